@@ -1,0 +1,3 @@
+Public Class Ajuda_Configuracao_Contas_Pagar_Plano_3
+
+End Class

@@ -1,0 +1,6 @@
+''' <summary>
+''' Base type JaltaRioPopup and all content are declared in the XAML.
+''' </summary>
+Public Class Ajuda_Confirmacao_Leitura
+    ' Nada aqui, por enquanto. Apenas esta tela XAML.
+End Class

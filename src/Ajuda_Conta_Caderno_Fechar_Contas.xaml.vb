@@ -1,0 +1,6 @@
+''' <summary>
+''' Popup whose only content, set in its markup, is a sample image.
+''' </summary>
+Public Class Ajuda_Conta_Caderno_Fechar_Contas
+
+End Class

@@ -1,0 +1,6 @@
+''' <summary>
+''' Has no members; this help screen has no code-behind logic.
+''' </summary>
+Public Class Ajuda_Correcao_Consignacao
+
+End Class

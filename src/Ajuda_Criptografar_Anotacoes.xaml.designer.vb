@@ -1,0 +1,2 @@
+Partial Public Class Ajuda_Criptografar_Anotacoes
+End Class

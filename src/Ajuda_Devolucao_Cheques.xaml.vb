@@ -1,0 +1,7 @@
+''' <summary>
+''' Help popup with no code of its own. All behaviour comes from JaltaRioPopup.
+''' </summary>
+Public Class Ajuda_Devolucao_Cheques
+    Inherits JaltaRioControls.JaltaRioPopup
+
+End Class

@@ -1,0 +1,15 @@
+Imports System.Windows
+Imports S9_Classe_Dados
+
+''' <summary>
+''' Interaction logic for Ajuda_Entrada_Doc_Fiscal_Saida.xaml
+''' </summary>
+Partial Public Class Ajuda_Verificacao_Estoque
+    ''' <summary>
+    ''' InitializeComponent loads the markup that names this class as its x:Class.
+    ''' </summary>
+    Public Sub New()
+        Me.InitializeComponent()
+
+    End Sub
+End Class

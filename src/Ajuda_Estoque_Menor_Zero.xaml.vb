@@ -1,0 +1,11 @@
+Imports System.Windows
+
+''' <summary>
+''' Help popup for an option, with no code beyond loading its XAML.
+''' </summary>
+Public Class Ajuda_Estoque_Menor_Zero
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+End Class

@@ -1,0 +1,5 @@
+''' <summary>
+''' Base type JaltaRioPopup comes from the root element of the XAML.
+''' </summary>
+Public Class Ajuda_Filtros_Contagem
+End Class

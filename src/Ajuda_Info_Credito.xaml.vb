@@ -1,0 +1,6 @@
+''' <summary>
+''' Help popup with no code of its own. All behaviour comes from JaltaRioPopup.
+''' </summary>
+Public Class Ajuda_Info_Credito
+
+End Class

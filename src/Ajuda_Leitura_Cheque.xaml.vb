@@ -1,0 +1,2 @@
+Partial Public Class Ajuda_Leitura_Cheque
+End Class

@@ -1,0 +1,17 @@
+''' <summary>
+''' Interaction logic for Ajuda_Passos_Cobranca_Ligacao.xaml
+''' </summary>
+Partial Public Class Ajuda_Passos_Cobranca_Ligacao
+    Inherits JaltaRioControls.JaltaRioPopup
+
+    ''' <summary>
+    ''' Builds the popup from its XAML; named elements are Nothing until InitializeComponent runs.
+    ''' </summary>
+    Public Sub New()
+        ' This call is required by the designer.
+        InitializeComponent()
+
+        ' Add any initialization after the InitializeComponent() call.
+
+    End Sub
+End Class

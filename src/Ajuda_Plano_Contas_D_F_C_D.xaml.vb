@@ -1,0 +1,13 @@
+Imports S9_Ambiente.Ambiente
+Imports S9_Classe_Dados
+Imports S9_Funcoes.Recurso
+Imports S9_Utilitarios_Dados.Datas
+Imports S9_Utilitarios_Dados.Formatacao_Dados
+Imports S9_Utilitarios_Interface.Formatacao_Controles
+Imports S9_Nucleo.Ferramentas
+Imports S9_Ambiente.Inclusoes
+Imports JaltaRio_Funcoes.Recurso
+
+Partial Public Class Ajuda_Plano_Contas_D_F_C_D : Inherits JaltaRioControls.JaltaRioPopup
+
+End Class

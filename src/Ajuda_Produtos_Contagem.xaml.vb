@@ -1,0 +1,6 @@
+''' <summary>
+''' Base type JaltaRioPopup comes from the root element of the XAML.
+''' </summary>
+Public Class Ajuda_Produtos_Contagem
+
+End Class

@@ -1,0 +1,2 @@
+Partial Public Class Ajuda_Somente_Renegociados
+End Class

@@ -1,0 +1,2 @@
+Partial Public Class Ajuda_Tela_Carne
+End Class

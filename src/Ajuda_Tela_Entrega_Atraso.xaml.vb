@@ -1,0 +1,18 @@
+Imports IdealSoft_Classe_Dados
+Imports S9_Classe_Dados
+Imports System.Windows
+Imports IdealSoftControls
+Imports S9_Utilitarios_Dados
+
+''' <summary>
+''' Help popup about late deliveries; adds nothing beyond the base popup.
+''' </summary>
+Public Class Ajuda_Tela_Entrega_Atraso
+
+	Inherits IdealSoftPopup
+
+#Region "PROPRIEDADES"
+
+#End Region
+
+End Class

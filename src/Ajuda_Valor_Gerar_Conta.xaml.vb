@@ -1,0 +1,6 @@
+''' <summary>
+''' Help popup without code-behind. Display and closing come from JaltaRioPopup.
+''' </summary>
+Public Class Ajuda_Valor_Gerar_Conta
+
+End Class

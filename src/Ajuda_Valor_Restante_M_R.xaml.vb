@@ -1,0 +1,6 @@
+''' <summary>
+''' Code-behind is empty; the popup's behaviour comes from IdealSoftPopup.
+''' </summary>
+Public Class Ajuda_Valor_Restante_M_R
+
+End Class

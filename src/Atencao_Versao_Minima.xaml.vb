@@ -1,0 +1,17 @@
+''' <summary>
+''' Interaction logic for Atencao_Versao_Minima.xaml
+''' </summary>
+Partial Public Class Atencao_Versao_Minima
+    Inherits JaltaRioControls.JaltaRioPopup
+
+    ''' <summary>
+    ''' Builds the popup from its XAML; named elements are Nothing until InitializeComponent runs.
+    ''' </summary>
+    Public Sub New()
+        ' This call is required by the designer.
+        InitializeComponent()
+
+        ' Add any initialization after the InitializeComponent() call.
+
+    End Sub
+End Class

@@ -1,0 +1,5 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
+Partial Class ConsumptionItemsScreen
+    Inherits System.Windows.Controls.UserControl
+
+End Class

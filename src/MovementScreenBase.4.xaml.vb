@@ -1,0 +1,4 @@
+Partial Public MustInherit Class MovementScreenBase
+    Inherits JaltaRioControls.JaltaRioTela_Acoplavel
+
+End Class

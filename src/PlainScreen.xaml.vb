@@ -1,0 +1,7 @@
+''' <summary>
+''' A plain UserControl with no members of its own.
+''' </summary>
+Public Class PlainScreen
+    Inherits System.Windows.Controls.UserControl
+
+End Class

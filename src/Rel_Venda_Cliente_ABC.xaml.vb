@@ -1,0 +1,3 @@
+Partial Public Class Tela_Rel_Venda_Cliente_ABC
+
+End Class

@@ -1,0 +1,3 @@
+Partial Public Class Tela_Rel_Vendas_por_Area
+
+End Class

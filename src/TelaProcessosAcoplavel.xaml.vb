@@ -1,0 +1,7 @@
+Imports System.ComponentModel
+Imports JaltaRioControls
+
+Partial Public Class TelaProcessosAcoplavel
+    Inherits JaltaRioTela_Acoplavel
+    Implements INotifyPropertyChanged
+End Class

@@ -1,0 +1,3 @@
+Partial Public Class Tela_Bloqueio_CTP
+
+End Class

@@ -1,0 +1,3 @@
+Public Class ServiceOrderImportScreen
+
+End Class

@@ -1,0 +1,8 @@
+Imports S9_Classes
+Imports S9_Funcoes
+Imports S9_Classe_Dados
+Partial Public Class BuscaCobrancaAgrupada
+#Region "Variáveis"
+    Inherits IdealSoftControls.IdealSoftTela_Acoplavel
+#End Region
+End Class

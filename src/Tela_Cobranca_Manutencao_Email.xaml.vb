@@ -1,0 +1,3 @@
+Partial Public Class Tela_Cobranca_Manutencao_Email
+
+End Class

@@ -1,0 +1,47 @@
+''' <summary>
+''' Static welcome page shown at step 1. It has no bindings or code of its own.
+''' </summary>
+Public Class Tela_Configuracao_Expressa_Inicio
+
+#Region "Declaração Controladores / Telas"
+
+#End Region
+
+#Region "Declaração Variáveis"
+#End Region
+
+#Region "Métodos Construtores"
+
+#End Region
+
+#Region "Sub New"
+
+    Public Sub New()
+
+        InitializeComponent()
+
+        ' Adicione quaisquer inicializações após a chamada InitializeComponent().
+
+    End Sub
+#End Region
+
+#Region "Métodos de Inicialização da Tela"
+
+#End Region
+
+#Region "Métodos Destrutores"
+
+#End Region
+
+#Region "Métodos Click"
+#End Region
+
+#Region "Métodos Controlador"
+
+#End Region
+
+#Region "Métodos Auxiliares"
+
+#End Region
+
+End Class

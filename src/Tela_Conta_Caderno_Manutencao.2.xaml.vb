@@ -1,0 +1,3 @@
+Partial Public Class Tela_Conta_Caderno_Manutencao
+
+End Class

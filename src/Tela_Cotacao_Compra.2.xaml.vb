@@ -1,0 +1,3 @@
+Partial Public Class Tela_Cotacao_Compra : Implements ITela_Edicao_Local
+
+End Class

@@ -1,0 +1,3 @@
+Partial Public Class Tela_Digita_Grade
+
+End Class

@@ -1,0 +1,22 @@
+Imports System.Windows
+Imports System.Windows.Controls
+Imports System.Windows.Input
+Imports IdealSoftControls
+
+Partial Public Class Tela_Industria_Composicao_Produtos
+    Inherits IdealSoftTela_Acoplavel
+
+    Private Popup_Ajuda As Ajuda_Composicao_Produto
+
+    Private Sub B_Ajuda_Composicao_Produto_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Ajuda_Composicao_Produto.MouseUp
+
+        ' Clicks while the popup is still open do nothing; once it is closed, a fresh instance
+        ' replaces the old one.
+        If Popup_Ajuda Is Nothing OrElse Popup_Ajuda.Situacao = IdealSoftPopup_Situacao.Fechado Then
+
+            Popup_Ajuda = New Ajuda_Composicao_Produto
+            Popup_Ajuda.Mostrar(Me, B_Ajuda_Composicao_Produto, Nothing)
+
+        End If
+    End Sub
+End Class

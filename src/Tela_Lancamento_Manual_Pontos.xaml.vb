@@ -1,0 +1,3 @@
+Partial Public Class Tela_Lancamento_Manual_Pontos
+
+End Class

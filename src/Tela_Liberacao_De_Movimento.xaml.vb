@@ -1,0 +1,4 @@
+Partial Public Class Tela_Liberacao_De_Movimento
+
+
+End Class

@@ -1,0 +1,3 @@
+Partial Public Class Tela_Movimento_Encomendas
+
+End Class

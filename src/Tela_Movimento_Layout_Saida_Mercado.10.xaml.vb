@@ -1,0 +1,456 @@
+Imports S9_Ambiente
+Imports S9_Classe_Dados
+Imports S9_Classe_Dados.Util.Log.[Enum]
+Imports S9_Classes
+Imports S9_Funcoes
+Imports JaltaRio_Funcoes
+Imports JaltaRioControls
+Imports System.Windows
+Imports System.Windows.Controls
+Imports System.Windows.Input
+
+Partial Public Class Tela_Movimento_Layout_Saida_Mercado
+    Inherits JaltaRioTela_Acoplavel
+
+    '*************************************
+    '        VARIÁVEIS DE TELA
+    '*************************************
+
+    ''' <summary>
+    ''' Converts from Object by implicit narrowing, which compiles only with Option Strict Off; an
+    ''' element of another type throws InvalidCastException.
+    ''' </summary>
+    Private Shared Function ToMovimentoItem2(Item As Object) As Movimento_Item
+        Return Item
+    End Function
+
+    Private Shared Function GetPriceTableOrder2(Item As Movimento_Item) As Integer
+        Return Item.Linha_Banco_Dados.Ordem_Tabela_Preco
+    End Function
+
+    Private Sub UpdateRecebimentoPagamentoState()
+        If UC_Recebimento_Pagamento IsNot Nothing Then
+            ' The warning shows only when the user can neither save the payment method nor receive
+            ' the sale; in that one case the fields are also locked below.
+            UC_Recebimento_Pagamento.Aviso_Financ_Movimento.Visibility = If(Not Controlador_Movimento_Tela_Saida.Permissoes_Movimento.VENDAS_PODE_GRAVAR_FORMA_PAGTO(False, Nothing) AndAlso Not Controlador_Movimento_Tela_Saida.Permissoes_Movimento.VENDAS_PODE_RECEBER_VENDAS(False, Nothing), Visibility.Visible, Visibility.Hidden)
+            If Not Controlador_Movimento_Tela_Saida.Permissoes_Movimento.VENDAS_PODE_GRAVAR_FORMA_PAGTO(False, Nothing) AndAlso Not Controlador_Movimento_Tela_Saida.Permissoes_Movimento.VENDAS_PODE_RECEBER_VENDAS(False, Nothing) Then
+                UC_Recebimento_Pagamento.Campos_Habilitados = False
+            Else
+                ' With at least one permission granted, the fields stay editable until the
+                ' financial part is either effected or de-effected; Or evaluates both flags.
+                UC_Recebimento_Pagamento.Campos_Habilitados = Not (Controlador_Movimento.Linha.Efetivado_Financeiro Or Controlador_Movimento.Linha.Desefetivado_Financeiro)
+            End If
+        End If
+    End Sub
+
+    Private Shared Function GetSellerOrder(Itens As Movimento_Item) As Integer
+        Return Itens.Linha_Banco_Dados.Ordem_Vendedor
+    End Function
+
+    Private Shared Function SelectIntKey(F As Integer) As Integer
+        Return F
+    End Function
+
+    Private Shared Function GetSecondSellerOrder(Itens As Movimento_Item) As Integer
+        Return Itens.Linha_Banco_Dados.Ordem_Vendedor2
+    End Function
+
+    Private Shared Function SelectSecondIntKey(F As Integer) As Integer
+        Return F
+    End Function
+
+    Private Sub SetUnitPrice(Valor As Decimal)
+        Controlador_Movimento.Controlador_Itens.Linha.Preco_Unitario = Valor
+        ' Price and Alterou_Preco are set together; setting only the price leaves the item
+        ' unmarked as changed.
+        Controlador_Movimento.Controlador_Itens.Linha.Alterou_Preco = True
+    End Sub
+
+    Private Sub ShowSavingAndSave()
+        _Espera_Gravacao = New Espera_Circular()
+
+        ' The wait indicator is placed over the payment panel before saving starts;
+        ' _UC_Recebimento_Pagamento must already exist here.
+        Exibir_Tela(_Espera_Gravacao, Tela_Raiz, _UC_Recebimento_Pagamento.Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
+        Realiza_Gravacao()
+    End Sub
+
+    Private Sub RequestClientDataThenFocusSearch()
+        ' Product search gets focus only through this callback, after the client-data step has run
+        ' or been skipped.
+        Chamar_Tela_Dados_Cliente_Se_Necessario(AddressOf FocusProductSearch)
+    End Sub
+
+    Private Sub FocusProductSearch()
+        _UC_Movimento_Prod_Serv_Cabecalho.Busca_ProdServ.Focus()
+    End Sub
+
+    Private Sub ScrollListToLastItem()
+        ' Needs at least one item: with an empty list the index is -1 and Items throws.
+        ListBox_Produtos_Comprados.ScrollIntoView(ListBox_Produtos_Comprados.Items(ListBox_Produtos_Comprados.Items.Count - 1))
+    End Sub
+
+    ''' <summary>
+    ''' Same implicit conversion as above; every element must implement IFinanceiro_Contas.
+    ''' </summary>
+    Private Shared Function ToFinanceiroContas(i As Object) As IFinanceiro_Contas
+        Return i
+    End Function
+
+    Private Shared Function GetFinanceiroContasOrder(i As IFinanceiro_Contas) As Integer
+        Return i.Ordem
+    End Function
+
+    Private Shared Function ToFinanceiroContasItem(i As Object) As IFinanceiro_Contas
+        Return i
+    End Function
+
+    Private Shared Function GetFinanceiroContasItemOrder(i As IFinanceiro_Contas) As Integer
+        Return i.Ordem
+    End Function
+
+    Private Sub MoveFocusToNextAfterPrint()
+        Mover_Foco_Proximo()
+    End Sub
+
+    Private Sub FocusFirstObservacao()
+        _UC_Observacoes_Carne.Text_Observacao_1.Focus()
+    End Sub
+
+    Private Shared Sub RethrowException(ex As Exception)
+        Throw ex
+    End Sub
+
+    Private Sub FocusObservacaoField()
+        _UC_Observacoes_Carne.Text_Observacao_1.Focus()
+    End Sub
+
+    Private Shared Sub RethrowError(ex As Exception)
+        Throw ex
+    End Sub
+
+    Private Sub ShowNoCarneSelectedDialog()
+        Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", "Não é possível realizar a impressão. Selecione um movimento que contenha carnês.", Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Nothing, Nothing, "", TextAlignment.Center, False, True, False)
+    End Sub
+
+    Private Shared Function GetEmissionDate(Data_Nota As Movimento_Documentos_Fiscais) As Date
+        ' Throws InvalidOperationException when the document has no emission date.
+        Return Data_Nota.Data_Emissao.Value
+    End Function
+
+    Private Shared Function ToContasDetalhes(Item As Object) As View_Financeiro_Contas_Detalhes
+        Return Item
+    End Function
+
+    Private Shared Function GetCobrancaCity(Item As View_Financeiro_Contas_Detalhes) As String
+        Return Item.Cidade_Cli_For_Cob
+    End Function
+
+    Private Sub HideDescontoAcrescimoPanels()
+        ' The discount and surcharge totals are applied before either panel is hidden.
+        Depois_Calcula_Acrescimo_Desconto()
+        If _UC_Desconto IsNot Nothing Then
+            Ocultar_Tela(_UC_Desconto, 300, 0, True, AddressOf FocusSearchAfterHideDesconto, False, Nothing)
+            ' The field is cleared so a later call does not try to hide the same panel again; both
+            ' panels may be open and each is handled.
+            _UC_Desconto = Nothing
+        End If
+        If _UC_Acrescimo IsNot Nothing Then
+            Ocultar_Tela(_UC_Acrescimo, 300, 0, True, AddressOf FocusSearchAfterHideAcrescimo, False, Nothing)
+            _UC_Acrescimo = Nothing
+        End If
+    End Sub
+
+    Private Sub FocusSearchAfterHideDesconto()
+        _UC_Movimento_Prod_Serv_Cabecalho.Busca_ProdServ.Focus()
+    End Sub
+
+    Private Sub FocusSearchAfterHideAcrescimo()
+        _UC_Movimento_Prod_Serv_Cabecalho.Busca_ProdServ.Focus()
+    End Sub
+
+    Private Shared Function ToMovimentoItemSaida(Mov As Object) As Movimento_Item_Saida
+        Return Mov
+    End Function
+
+    Private Shared Function GetProdServOrder(Mov As Movimento_Item_Saida) As Integer
+        Return Mov.Linha_Banco_Dados.Ordem_Prod_Serv
+    End Function
+
+    Private Shared Function GetProdServSortOrder(Prod_Serv As Prod_Serv) As Integer
+        Return Prod_Serv.Ordem
+    End Function
+
+    ''' <summary>
+    ''' Mov is not read; the result comes only from Prod_Serv.
+    ''' </summary>
+    Private Shared Function GetProdServCurrencyOrder(Mov As Movimento_Item_Saida, Prod_Serv As Prod_Serv) As Integer
+        Return Prod_Serv.Ordem_Moeda
+    End Function
+
+    Private Sub MoveFocusForward()
+        Mover_Foco_Proximo()
+    End Sub
+
+    Private Shared Sub DoNothing()
+    End Sub
+
+    Private Shared Function IsNotProdServType(P As Movimento_Item) As Boolean
+        ' True for every item whose type is not a service, whatever the method name says.
+        Return P.Linha_Banco_Dados.Tipo <> Ler_Codigo(Enumerador.Tipos_Prod_Serv.Servico)
+    End Function
+
+    Private Sub ShowDeliveryCancelledMessage()
+        Exibir_Dialogo("Atenção", "A entrega de itens foi cancelada.", Retorna_Objeto_Foco_Aba_Atual(), False, Nothing)
+        ' The same text is shown to the user and written to the log.
+        Grava_Log_V2(Acao_INTERMEDIARIO.Entrega_Itens, "A entrega de itens foi cancelada.", True, True)
+    End Sub
+
+    Private Sub SelectAndLogDeliveryCompleted(Ordem_Novo_Movimento As Integer)
+        Selecionar(Ordem_Novo_Movimento)
+        Grava_Log_V2(Acao_INTERMEDIARIO.Entrega_Itens, "Concluiu Entrega de Itens do Pedido de Venda", True, True)
+    End Sub
+
+    Private Sub ShowTrocaOperacaoScreen()
+        Dim Tela_Troca As New UC_Movimento_Troca_Operacao_Saida(Me, True)
+        ' The handler is attached before the screen is shown, so the completion event cannot fire
+        ' unhandled.
+        AddHandler Tela_Troca.Concluiu_Troca, AddressOf OnTrocaOperacaoConcluida
+        Exibir_Tela(Tela_Troca, Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
+    End Sub
+
+    Private Sub FocusProductSearchOnReturn()
+        _UC_Movimento_Prod_Serv_Cabecalho.Busca_ProdServ.Focus()
+    End Sub
+
+    Private Sub OnClearItemsDialogConcluded(Dlg As Dialogo, eventos As Dialogo_Concluido_EventArgs)
+        ' Compares the button caption, so it must match the caption the dialog was built with.
+        If Dlg.Botao_Selecionado = "Sim" Then
+            ' SelectAll turns the single-item delete below into a delete of every item; when the
+            ' list is hidden, the delete acts on the current selection instead.
+            If ListBox_Produtos_Comprados.Visibility = Visibility.Visible Then
+                ListBox_Produtos_Comprados.SelectAll()
+            End If
+            B_Apagar_Item_Lista_Click()
+        End If
+    End Sub
+
+    Private Sub ConfirmUnfinalizeHandler(Argumento As Classe_Movimento.Confirmar_DesefetivacaoEventArgs)
+        Dim Mensagem As String = "Deseja realmente desefetivar esta " & Controlador_Movimento.Entrada_Saida_Minusculo & "?"
+        ' A complementary message that is empty or only whitespace is ignored; otherwise it goes
+        ' on its own line above the question.
+        If Argumento.Mensagem_Complementar IsNot Nothing AndAlso Argumento.Mensagem_Complementar.Trim().Length > 0 Then
+            Mensagem = Argumento.Mensagem_Complementar & vbCrLf & Mensagem
+        End If
+
+        ' Only an answer of "Não" sets Cancelar; any other returned caption lets the operation go
+        ' ahead.
+        Dim Resposta As String = Dialogo_Modal.Mostrar("Atenção", Mensagem, B_Gravar, {"Sim", "Não"}, {"Estilo_Botao_Apagar", "Estilo_Botao_Busca"}, False, "Não", Tamanhos_Dialogo_Modal.Medio)
+        If Resposta = "Não" Then
+            Argumento.Cancelar = True
+        End If
+    End Sub
+
+    Private Sub MoveToNextControl()
+        Mover_Foco_Proximo()
+    End Sub
+
+    Private Sub FocusCurrentTabObject()
+        Retorna_Objeto_Foco_Aba_Atual().Focus()
+    End Sub
+
+    Private Sub OnTransformaOrcamentoSelected(Operacao As Operacoes)
+        ' A Nothing operation ends here without converting the quote.
+        If Operacao Is Nothing Then
+            Exit Sub
+        End If
+        Executa_Transforma_Orcamento_Saida(Operacao)
+    End Sub
+
+    Private Sub FocusCurrentTabAfterTransforma()
+        Retorna_Objeto_Foco_Aba_Atual().Focus()
+    End Sub
+
+    Private Sub OnMantemOrcamentoCriaVendaSelected(Operacao As Operacoes)
+        ' A Nothing operation ends here without creating the sale.
+        If Operacao Is Nothing Then
+            Exit Sub
+        End If
+        Executa_Mantem_Orcamento_Cria_Venda(Operacao)
+    End Sub
+
+    Private Sub FocusCurrentTabAfterMantem()
+        Retorna_Objeto_Foco_Aba_Atual().Focus()
+    End Sub
+
+    Private Sub FocusCurrentTabAfterCriaVenda()
+        Retorna_Objeto_Foco_Aba_Atual().Focus()
+    End Sub
+
+    Private Sub QueryNFeReceiptAuthorization()
+        Controlador_Movimento.Controlador_Movimento_NFe.Consultar_Recibo_Autorizacao(Enumerador.Movimento.Identificacao_Documento.NFe)
+    End Sub
+
+    Private Sub FindNFeByIdentification()
+        Controlador_Movimento.Controlador_Documentos_Fiscais.Controlador_NFe_Eventos.Encontra_NFe(Enumerador.Movimento.Identificacao_Documento.NFe)
+    End Sub
+
+    Private Sub FindNFeByIdentificationAgain()
+        Controlador_Movimento.Controlador_Documentos_Fiscais.Controlador_NFe_Eventos.Encontra_NFe(Enumerador.Movimento.Identificacao_Documento.NFe)
+    End Sub
+
+    Private Sub FocusCurrentTabAfterNFeFind()
+        Retorna_Objeto_Foco_Aba_Atual().Focus()
+    End Sub
+
+    Private Sub FocusCurrentTabAfterNFeQuery()
+        Retorna_Objeto_Foco_Aba_Atual().Focus()
+    End Sub
+
+    Private Sub QuerySecondNFeReceiptAuthorization()
+        ' Same query as the NFe one above, for the NFCe identification.
+        Controlador_Movimento.Controlador_Movimento_NFe.Consultar_Recibo_Autorizacao(Enumerador.Movimento.Identificacao_Documento.NFCe)
+    End Sub
+
+    Private Sub FindSecondNFeDocument()
+        Controlador_Movimento.Controlador_Documentos_Fiscais.Controlador_NFe_Eventos.Encontra_NFe(Enumerador.Movimento.Identificacao_Documento.NFCe)
+    End Sub
+
+    Private Sub MoveFocusNextTraversal()
+        Me.MoveFocus(New TraversalRequest(FocusNavigationDirection.Next))
+    End Sub
+
+    Private Function IsLayoutGravarOrder(F As Layout_Impressao) As Boolean
+        ' A layout matches only when its Ordem equals the fixed order configured for saving.
+        Return F.Ordem = Controlador_Movimento_Tela_Saida.Configuracoes_Movimento.ORDEM_LAYOUT_FIXO_GRAVAR
+    End Function
+
+    Private Function IsLayoutReceberOrder(F As Layout_Impressao) As Boolean
+        ' A layout matches only when its Ordem equals the fixed order configured for receiving.
+        Return F.Ordem = Controlador_Movimento_Tela_Saida.Configuracoes_Movimento.ORDEM_LAYOUT_FIXO_RECEBER
+    End Function
+
+    Private Sub RunAsyncFocusCurrentTab(Args As Chamadas_Assincronas_Args)
+        Dim Retorno As New UiCallback(AddressOf FocusCurrentTabAsync)
+        ' Invoke runs the delegate at once on the calling thread, and WPF focus changes need the
+        ' UI thread.
+        Retorno.Invoke()
+    End Sub
+
+    Private Sub FocusCurrentTabAsync()
+        Retorna_Objeto_Foco_Aba_Atual().Focus()
+    End Sub
+
+    Private Shared Function ToMovimentoItemFromProdServ(Prod_Serv As Object) As Movimento_Item
+        Return Prod_Serv
+    End Function
+
+    Private Shared Function GetLinhaBancoDados(Prod_Serv As Movimento_Item) As View_Movimento_Prod_Serv
+        Return Prod_Serv.Linha_Banco_Dados
+    End Function
+
+    Private Shared Function ToMovimentoItemFromItem(Item As Object) As Movimento_Item
+        Return Item
+    End Function
+
+    Private Shared Function GetItemPriceTableOrder(Item As Movimento_Item) As Integer
+        Return Item.Linha_Banco_Dados.Ordem_Tabela_Preco
+    End Function
+
+    Private Shared Function ToMovimentoItemCandidate(Item As Object) As Movimento_Item
+        Return Item
+    End Function
+
+    Private Shared Function GetItemPriceTableIndex(Item As Movimento_Item) As Integer
+        Return Item.Linha_Banco_Dados.Ordem_Tabela_Preco
+    End Function
+
+    ''' <summary>
+    ''' This parameter shadows the member of the same name, so LIMPAR_APOS_RECEBIMENTO is read from
+    ''' the controller passed in, not from the screen's own.
+    ''' </summary>
+    Private Sub ClearInicialAfterRecebimento(Controlador_Movimento As Classe_Movimento_Saida_Tela_Saida)
+        If Controlador_Movimento.Configuracoes_Movimento.LIMPAR_APOS_RECEBIMENTO AndAlso Me.UC_Movimento_Inicio IsNot Nothing Then
+            With _UC_Movimento_Inicio
+                ' Proximo_Foco is pointed at B_Nova only while it is enabled, so focus is never
+                ' handed to a disabled button.
+                If .B_Nova.IsEnabled Then
+                    .Proximo_Foco = .B_Nova
+                End If
+            End With
+        End If
+    End Sub
+
+    Private Sub OnTrocaOperacaoClick(sender As Object, e As RoutedEventArgs)
+        Button_Troca_Operacao_Click()
+    End Sub
+
+    Private Sub OnTrocaCliForClick(sender As Object, e As RoutedEventArgs)
+        Button_Troca_Cli_For_Click()
+    End Sub
+
+    Private Sub OnApagarItemClick(sender As Object, e As RoutedEventArgs) Handles B_Apagar_Item_Lista.Click
+        B_Apagar_Item_Lista_Click()
+    End Sub
+
+    Private Sub OnApagarTodosItensClick(sender As Object, e As RoutedEventArgs) Handles B_Apagar_Todos_Item_Lista.Click
+        B_Apagar_Todos_Item_Lista_Click()
+    End Sub
+
+    Private Sub OnGravarMouseUp(sender As Object, e As RoutedEventArgs) Handles B_Gravar.Click
+        B_Gravar_MouseUp()
+    End Sub
+
+    Private Sub OnReceberMouseUp(sender As Object, e As RoutedEventArgs) Handles B_Receber.Click
+        B_Receber_MouseUp()
+    End Sub
+
+    Private Sub OnEstoqueMouseUp(sender As Object, e As RoutedEventArgs) Handles B_Estoque.Click
+        B_Estoque_MouseUp()
+    End Sub
+
+    Private Sub OnLimparMouseUp(sender As Object, e As RoutedEventArgs) Handles B_Limpar.Click
+        B_Limpar_MouseUp()
+    End Sub
+
+    Private Sub OnBuscarMouseUp(sender As Object, e As RoutedEventArgs) Handles B_Buscar.Click
+        B_Buscar_MouseUp()
+    End Sub
+
+    Private Sub OnImprimirBoletoLaserMouseUp(sender As Object, e As MouseButtonEventArgs) Handles Imprimir_Boleto_Laser.MouseUp
+        Imprimir_Boleto_Laser_MouseUp()
+    End Sub
+
+    Private Sub OnTicketMouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Ticket.MouseUp
+        B_Ticket_MouseUp()
+    End Sub
+
+    Private Sub OnCarneCodigoBarrasMouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Carne_Com_Codigo_Barras.MouseUp
+        B_Carne_Com_Codigo_Barras_MouseUp()
+    End Sub
+
+    Private Sub OnCarneCustomizadoMouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Carne_Customizado.MouseUp
+        B_Carne_Customizado_MouseUp()
+    End Sub
+
+    Private Sub OnImprimirFaturasMouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Imprimir_Faturas.MouseUp
+        B_Imprimir_Faturas_MouseUp()
+    End Sub
+
+    Private Sub OnFolhaDespachoMouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Folha_Despacho.MouseUp
+        B_Folha_Despacho_MouseUP()
+    End Sub
+
+    Private Sub OnBoletoEmailMouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Boleto_Email.MouseUp
+        B_Boleto_Email_MouseUp()
+    End Sub
+
+    Private Sub OnEmailMouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Email.MouseUp
+        B_Email_MouseUp()
+    End Sub
+
+    Private Sub OnTicketPdfEmailMouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Ticket_PDF_Email.MouseUp
+        B_Ticket_PDF_Email_MouseUp()
+    End Sub
+
+End Class

@@ -1,0 +1,66 @@
+Partial Class Tela_Movimento_Layout_Saida_Mercado
+    Inherits JaltaRioControls.JaltaRioTela_Acoplavel
+    Implements System.ComponentModel.INotifyPropertyChanged, S9_Telas.ITela_Edicao_Local, S9_Telas.ITela_Movimento, S9_Telas.ITela_Pai_Menu_Fiscal, S9_Classes.ITEF_Envio_Nota, System.Windows.Markup.IComponentConnector
+
+    Friend WithEvents B_Fechar_Tela As JaltaRioControls.JaltaRioButton
+    Friend WithEvents Borda_Logo_Shop As System.Windows.Controls.Border
+    Friend WithEvents Borda_Logo_Cliente As System.Windows.Controls.Border
+    Friend WithEvents Conteudo_Estoque_Nao_Efetivado As System.Windows.Controls.ContentControl
+    Friend WithEvents Conteudo_Estoque_Efetivado As System.Windows.Controls.ContentControl
+    Friend WithEvents Conteudo_Estoque_Desefetivado As System.Windows.Controls.ContentControl
+    Friend WithEvents Conteudo_Financ_Nao_Efetivado As System.Windows.Controls.ContentControl
+    Friend WithEvents Conteudo_Financ_Efetivado As System.Windows.Controls.ContentControl
+    Friend WithEvents Conteudo_Financ_Desefetivado As System.Windows.Controls.ContentControl
+    Friend WithEvents Aba_Operador As System.Windows.Controls.Grid
+    Friend WithEvents Operador_Nome As System.Windows.Controls.TextBlock
+    Friend WithEvents Grid_Limite_Credito As System.Windows.Controls.Grid
+    Friend WithEvents Grid_Valor_Limite_Credito As System.Windows.Controls.Grid
+    Friend WithEvents Grid_Limite_Credito_Vencido As System.Windows.Controls.Grid
+    Friend WithEvents ListBox_Produtos_Comprados As JaltaRioControls.JaltaRioListBox
+    Friend WithEvents B_Editar_Item_Lista As JaltaRioControls.JaltaRioButton
+    Friend WithEvents B_Apagar_Item_Lista As JaltaRioControls.JaltaRioButton
+    Friend WithEvents B_Apagar_Todos_Item_Lista As JaltaRioControls.JaltaRioButton
+    Friend WithEvents Text_Preco_Total As JaltaRioControls.JaltaRioTextBlockNumerico
+    Friend WithEvents Listbox_Documentos_Fiscais As JaltaRioControls.JaltaRioListBox
+    Friend WithEvents Grid_Container_Cabecalho As System.Windows.Controls.Grid
+    Friend WithEvents Grid_Menu_Rodape As System.Windows.Controls.Grid
+    Friend WithEvents Balao_Gravar As JaltaRioControls.JaltaRioBalaoAviso
+    Friend WithEvents B_Gravar As System.Windows.Controls.Button
+    Friend WithEvents Balao_Receber As JaltaRioControls.JaltaRioBalaoAviso
+    Friend WithEvents B_Receber As System.Windows.Controls.Button
+    Friend WithEvents Balao_Estoque As JaltaRioControls.JaltaRioBalaoAviso
+    Friend WithEvents B_Estoque As System.Windows.Controls.Button
+    Friend WithEvents B_Limpar As System.Windows.Controls.Button
+    Friend WithEvents B_Buscar As System.Windows.Controls.Button
+    Friend WithEvents B_Config_Tela As System.Windows.Controls.Button
+    Friend WithEvents Combo_Impressao As JaltaRioControls.JaltaRioComboBox
+    Friend WithEvents Imprimir_Boleto_Laser As System.Windows.Controls.Border
+    Friend WithEvents B_Ticket As System.Windows.Controls.Border
+    Friend WithEvents Item_Carne_Codigo_Barras As System.Windows.Controls.ComboBoxItem
+    Friend WithEvents B_Carne_Com_Codigo_Barras As System.Windows.Controls.Border
+    Friend WithEvents B_Carne_Customizado As System.Windows.Controls.Border
+    Friend WithEvents B_Ticket_Saida As System.Windows.Controls.TextBlock
+    Friend WithEvents Item_Imprimir_Faturas As System.Windows.Controls.ComboBoxItem
+    Friend WithEvents B_Imprimir_Faturas As System.Windows.Controls.Border
+    Friend WithEvents B_Folha_Despacho As System.Windows.Controls.Border
+    Friend WithEvents B_Relatorio_Entrada As System.Windows.Controls.Border
+    Friend WithEvents Combo_Email As JaltaRioControls.JaltaRioComboBox
+    Friend WithEvents B_Boleto_Email As System.Windows.Controls.Border
+    Friend WithEvents B_Email As System.Windows.Controls.Border
+    Friend WithEvents B_Ticket_PDF_Email As System.Windows.Controls.Border
+    Friend WithEvents Combo_Desconto As JaltaRioControls.JaltaRioComboBox
+    Friend WithEvents Item_B_Alterar_Preco_Unitario As System.Windows.Controls.ComboBoxItem
+    Friend WithEvents B_Alterar_Preco_Unitario As System.Windows.Controls.Border
+    Friend WithEvents Item_B_Desconto As System.Windows.Controls.ComboBoxItem
+    Friend WithEvents B_Desconto As System.Windows.Controls.Border
+    Friend WithEvents Item_B_Totais As System.Windows.Controls.ComboBoxItem
+    Friend WithEvents B_Totais As System.Windows.Controls.Border
+    Friend WithEvents Item_B_Total_Outras_Tabelas As System.Windows.Controls.ComboBoxItem
+    Friend WithEvents B_Total_Outras_Tabelas As System.Windows.Controls.Border
+    Friend WithEvents Item_B_Total_Outras_Moedas As System.Windows.Controls.ComboBoxItem
+    Friend WithEvents B_Total_Outras_Moedas As System.Windows.Controls.Border
+    Friend WithEvents Item_B_Despesas_Acessorias As System.Windows.Controls.ComboBoxItem
+    Friend WithEvents B_Despesas_Acessorias As System.Windows.Controls.Border
+    Friend WithEvents B_Cadrastro_Cliente As System.Windows.Controls.TextBlock
+    Friend WithEvents B_Foto_do_Cliente As System.Windows.Controls.TextBlock
+End Class

@@ -1,0 +1,28 @@
+Imports System.Windows.Controls
+Imports JaltaRio_Funcoes
+Imports S9_Ambiente.Enumerador
+Imports S9_Ambiente.Enumerador.Movimento.Telas
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports S9_Excecao
+Imports S9_Funcoes
+Public Class Tela_Movimento_Layout_Saida_Mercado_Fiscal
+    Inherits Tela_Movimento_Layout_Saida_Mercado
+
+    ''' <summary>
+    ''' As an Async Sub, its exceptions go to the WPF dispatcher and never reach the caller.
+    ''' </summary>
+    Protected Overrides Async Sub Depois_Calcula_Acrescimo_Desconto()
+        If _Tipo_Tela = Telas_Movimento.Saida_ECF Then
+            If Not Impressora_Fiscal.Instancia.Verifica_Comunicacao(False) Then
+                Throw New Exception("Alteração não permitida. ECF sem comunicação.")
+            End If
+            ' The receipt is totalled with the summed discount before the line is saved.
+            Controlador_Movimento.Totaliza_Cupom_Fiscal(Controlador_Movimento.Linha.Desconto_Valor_Somado)
+            Await CType(Controlador_Movimento, Classe_Movimento_Saida_Tela_Saida).Gravar_Linha()
+        End If
+        ' Runs only after the save finishes, and is skipped if the ECF check throws.
+        MyBase.Depois_Calcula_Acrescimo_Desconto()
+    End Sub
+
+End Class

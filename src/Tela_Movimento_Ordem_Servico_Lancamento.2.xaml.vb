@@ -1,0 +1,4 @@
+Imports S9_Classe_Dados.Util
+
+Public Class Tela_Movimento_Ordem_Servico_Lancamento
+End Class

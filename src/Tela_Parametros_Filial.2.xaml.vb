@@ -1,0 +1,4 @@
+Partial Public Class Tela_Parametros_Filial
+    Implements ITela_Edicao_Local
+
+End Class

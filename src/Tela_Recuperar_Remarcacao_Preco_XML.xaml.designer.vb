@@ -1,0 +1,39 @@
+Partial Class Tela_Recuperar_Remarcacao_Preco_XML
+    Inherits Global.IdealSoftControls.IdealSoftTela_Acoplavel
+
+    Friend WithEvents Tela_Raiz_Importar_XML As Global.System.Windows.Controls.Grid
+
+    Friend WithEvents Tela_Em_Si_Importar_XML As Global.System.Windows.Controls.Grid
+
+    Friend WithEvents Cabecalho As Global.IdealSoftControls.IdealSoftCabecalho
+
+    Friend WithEvents Cab_Nome As Global.System.Windows.Controls.TextBlock
+
+    Friend WithEvents B_Ajuda_Remarcacao_Preco As Global.System.Windows.Controls.ContentControl
+
+    Friend WithEvents Grid_Conteudo As Global.System.Windows.Controls.Grid
+
+    Friend WithEvents Caminho_Arquivo_Importar As Global.IdealSoftControls.IdealSoftTextBox
+
+    Friend WithEvents B_Alterar_Caminho As Global.IdealSoftControls.IdealSoftButton
+
+    Friend WithEvents Grid_Dados_XML As Global.System.Windows.Controls.Grid
+
+    Friend WithEvents Tabela_XML As Global.IdealSoftControls.IdealSoftTextBox
+
+    Friend WithEvents Grid_Produtos As Global.System.Windows.Controls.Grid
+
+    Friend WithEvents DataGrid_Importar As Global.IdealSoftControls.IdealSoftDataGrid
+
+    Friend WithEvents B_Imprimir As Global.IdealSoftControls.IdealSoftButton
+
+    Friend WithEvents Grid_Erros_Importacao As Global.System.Windows.Controls.Grid
+
+    Friend WithEvents Lista_Erros_Importacao As Global.IdealSoftControls.IdealSoftListBox
+
+    Friend WithEvents Botao_Imprimir_Erros As Global.IdealSoftControls.IdealSoftButton
+
+    Friend WithEvents B_Gravar_Importacao As Global.IdealSoftControls.IdealSoftButton
+
+    Friend WithEvents B_Limpar As Global.IdealSoftControls.IdealSoftButton
+End Class

@@ -1,0 +1,15 @@
+Imports System.ComponentModel
+
+''' <summary>
+''' Report screen that implements INotifyPropertyChanged so bindings can observe its properties.
+''' </summary>
+Public Class Tela_Rel_Cli_For_Normal
+    Inherits IdealSoftControls.IdealSoftTela_Acoplavel
+    Implements INotifyPropertyChanged
+
+#Region "Propriedades"
+
+    Public Event PropertyChanged(sender As Object, e As PropertyChangedEventArgs) Implements INotifyPropertyChanged.PropertyChanged
+
+#End Region
+End Class

@@ -1,0 +1,71 @@
+Imports S9_Excecao.Excecoes.Validacao
+
+Imports System.Data.Linq
+Imports System.Windows
+Imports S9_Funcoes
+
+''' <summary>
+''' Lógica interna para Tela_Rel_Contas_Receber_Cobranca.xaml
+''' </summary>
+Partial Public Class Tela_Rel_Contas_Receber_Cobranca
+    Inherits JaltaRioControls.JaltaRioTela_Acoplavel
+
+
+    ''' <summary>
+    ''' Prints the original collection accounts. Only Contas_Originais runs a query and writes the
+    ''' log.
+    ''' </summary>
+    Private Async Sub _Imprimir_Click_000(sender As Object, e As RoutedEventArgs) Handles btnImprimir.Click
+        Dim _Tela_Espera As New Espera_Circular
+        Dim _Ctrl_Focado As Windows.UIElement = Nothing
+        Dim _Tab_Index As Windows.Controls.UserControl = Nothing
+
+        Await Modulo_Animacoes.Exibir_TelaAsync(_Tela_Espera, Tela_Raiz, Tela_Em_Si)
+
+        Try
+            ' Other types run no query and write no log, yet the report still opens.
+            Select Case _Controlador.Tipo_Relatorio
+                Case S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorios_Contas.Contas_Originais
+                    Await _Controlador.Pesquisar_Contas_Originais()
+                    Dim _Log As String = "Imprimiu relatório - " & _Controlador.Tipo_Relatorio
+                    S9_Classe_Dados.Util.Log.Log.Escrever(S9_Ambiente.Enumerador.Modulo.Relatorios, S9_Ambiente.Enumerador.Telas.Tela_Relatorio_Contas_Cobranca_Originais, S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir, _Log)
+            End Select
+            S9_Classes.Relatorio.Retorno_Foco = btnImprimir
+
+            _Controlador.Abrir_Relatorios()
+            Await Modulo_Animacoes.Ocultar_TelaAsync(_Tela_Espera)
+        Catch ex As Campo_Obrigatorio_Branco
+            With ex
+                Select Case ex.Nome_Campo
+                    Case "Data Inicial"
+                        ' The message goes to the date and to Cbo_Filtro_Data together.
+                        _UC_Contas_Receber_Cobranca.Data_De.Mensagem_Erro = ex.Message
+                        _UC_Contas_Receber_Cobranca.Cbo_Filtro_Data.Mensagem_Erro = ex.Message
+                        _Ctrl_Focado = _UC_Contas_Receber_Cobranca.Data_De
+                        _Tab_Index = _UC_Contas_Receber_Cobranca
+                    Case "Data Final"
+                        _UC_Contas_Receber_Cobranca.Data_Ate.Mensagem_Erro = ex.Message
+                        _UC_Contas_Receber_Cobranca.Cbo_Filtro_Data.Mensagem_Erro = ex.Message
+                        _Ctrl_Focado = _UC_Contas_Receber_Cobranca.Data_Ate
+                        _Tab_Index = _UC_Contas_Receber_Cobranca
+                End Select
+            End With
+            ' The hide is synchronous because Await is not allowed in a Catch block.
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+        Catch ex As Campo_Incorreto
+            With ex
+                ' Only the final date is reported as incorrect.
+                Select Case ex.Nome_Campo
+                    Case "Data Final"
+                        _Ctrl_Focado = _UC_Contas_Receber_Cobranca.Data_Ate
+                        _UC_Contas_Receber_Cobranca.Data_Ate.Mensagem_Erro = ex.Message
+                End Select
+            End With
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+        Catch ex As Exception
+            ' Any other failure only hides the wait screen.
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+        End Try
+    End Sub
+
+End Class

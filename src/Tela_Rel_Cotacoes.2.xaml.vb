@@ -1,0 +1,12 @@
+Imports System.ComponentModel
+
+''' <summary>
+''' Report screen that implements INotifyPropertyChanged so bindings can observe its properties.
+''' </summary>
+Public Class Tela_Rel_Cotacoes
+    Inherits IdealSoftControls.IdealSoftTela_Acoplavel
+    Implements INotifyPropertyChanged
+
+    Public Event PropertyChanged(sender As Object, e As PropertyChangedEventArgs) Implements INotifyPropertyChanged.PropertyChanged
+
+End Class

@@ -1,0 +1,12 @@
+Imports System.ComponentModel
+
+''' <summary>
+''' Report screen that raises PropertyChanged so bindings can observe its properties.
+''' </summary>
+Public Class Tela_Rel_Geral
+    Inherits IdealSoftTela_Acoplavel
+    Implements INotifyPropertyChanged
+
+    Public Event PropertyChanged As System.ComponentModel.PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
+
+End Class

@@ -1,0 +1,60 @@
+#Region "Imports"
+
+Imports S9_Classe_Dados.Util.Log
+Imports S9_Excecao.Excecoes.Validacao
+Imports S9_Funcoes
+
+
+#End Region
+
+Partial Public Class Tela_Rel_OS_Cliente
+
+#Region "Métodos"
+
+#Region "Botões"
+
+#Region "Imprimir"
+
+    ''' <summary>
+    ''' Prints the service orders by customer report. The log is written only after
+    ''' Buscar_ClientesAsync returns.
+    ''' </summary>
+    Private Async Function Btn_Imprimir_Click() As Task Handles btnImprimir.Click
+
+        'Animação espera
+        Dim ctrlEspera = New Espera_Circular
+        Await Modulo_Animacoes.Exibir_TelaAsync(ctrlEspera, Tela_Raiz, Tela_Em_Si)
+
+        Try
+
+            'Busca Clientes
+            Await Controlador.Buscar_ClientesAsync
+
+            'Log 
+            Dim msg As String = "Imprimiu relatório - " & Controlador.Tipo_Selecionado
+            Log.Escrever([Enum].Modulo.Comercial, [Enum].Telas.Relatório_OS_Cliente, [Enum].Acao_INTERMEDIARIO.Imprimir_Relatórios, msg)
+
+            'Imprimir
+            Controlador.Imprimir()
+
+            'Ocuta espera
+            Modulo_Animacoes.Ocultar_TelaAsync(ctrlEspera)
+
+        Catch ex As Exception
+
+            ' Any failure hides the wait animation first, then shows the error from the callback.
+            Modulo_Animacoes.Ocultar_TelaAsync(ctrlEspera,
+                                               Call_Back:=Sub()
+                                                              MostrarErro(ex)
+                                                          End Sub)
+        End Try
+
+    End Function
+
+#End Region
+
+#End Region
+
+#End Region
+
+End Class

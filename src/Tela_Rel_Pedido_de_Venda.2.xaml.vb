@@ -1,0 +1,61 @@
+#Region "Imports"
+
+Imports S9_Ambiente
+Imports S9_Classe_Dados.Util.Log
+Imports S9_Excecao.Excecoes.Validacao
+Imports S9_Funcoes
+
+
+#End Region
+
+Partial Public Class Tela_Rel_Pedido_de_Venda
+
+#Region "Métodos"
+
+#Region "Botões"
+
+#Region "Imprimir"
+
+    ''' <summary>
+    ''' Prints the sales order report. The search, log and print all run inside Try, so any failure
+    ''' hides the wait animation.
+    ''' </summary>
+    Private Async Function _Btn_Imprimir_Click() As Task Handles btnImprimir.Click
+
+        'Animação espera
+        Dim Ctrl_Espera = New Espera_Circular
+        Await Modulo_Animacoes.Exibir_TelaAsync(Ctrl_Espera, Tela_Raiz, Tela_Em_Si)
+
+        Try
+
+            'Busca Pedido venda
+            Await Controlador.Buscar_Pedido_VendaAsync
+
+            'Log 
+            Dim msg As String = "Imprimiu relatório - " & Controlador.Tipo_Selecionado
+            Log.Escrever([Enum].Modulo.Comercial, [Enum].Telas.Relatório_Pedido_Venda, [Enum].Acao_INTERMEDIARIO.Imprimir_Relatórios, msg)
+
+            'Imprimir
+            Controlador.Imprimir()
+
+            'Ocuta espera
+            Modulo_Animacoes.Ocultar_TelaAsync(Ctrl_Espera)
+
+        Catch ex As Exception
+
+            ' The error is shown from the callback, after the wait animation is hidden.
+            Modulo_Animacoes.Ocultar_TelaAsync(Ctrl_Espera,
+                                               Call_Back:=Sub()
+                                                              MostrarErro(ex)
+                                                          End Sub)
+        End Try
+
+    End Function
+
+#End Region
+
+#End Region
+
+#End Region
+
+End Class

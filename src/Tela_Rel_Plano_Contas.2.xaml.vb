@@ -1,0 +1,7 @@
+''' <summary>
+''' Report screen, hosted like the other IdealSoftTela_Acoplavel screens.
+''' </summary>
+Public Class Tela_Rel_Plano_Contas
+    Inherits IdealSoftControls.IdealSoftTela_Acoplavel
+
+End Class

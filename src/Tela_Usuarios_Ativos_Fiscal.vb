@@ -1,0 +1,11 @@
+Public Class Tela_Usuarios_Ativos_Fiscal
+    Inherits Tela_Usuarios_Ativos
+
+    Public Sub New()
+        MyBase.New()
+        ' Set after MyBase.New, once the base has built the control buttons. This hides the
+        ' dock/undock button.
+        Me.Botoes_Controle_Tela.Mostra_Acoplar_Desacoplar = False
+    End Sub
+
+End Class

@@ -1,0 +1,5 @@
+''' <summary>
+''' Printer settings help pop-up; code-behind declares no members.
+''' </summary>
+Public Class Ajuda_Configuracao_Impressoras
+End Class

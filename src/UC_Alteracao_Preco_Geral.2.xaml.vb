@@ -1,0 +1,9 @@
+Imports System.Windows
+Imports System.Windows.Controls
+''' <summary>
+''' The base type must match the root element of this control's XAML.
+''' </summary>
+Public Class UC_Alteracao_Preco_Geral
+   Inherits UserControl
+
+End Class

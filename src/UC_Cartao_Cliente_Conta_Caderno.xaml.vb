@@ -1,0 +1,3 @@
+Partial Public Class Tela_Carta_Cliente_Conta_Caderno
+
+End Class

@@ -1,0 +1,4 @@
+Imports System.Windows.Controls
+Imports System.Windows
+Partial Public Class UC_Classes_Impostos_Imposto_ICMS_Formula_Subst
+End Class

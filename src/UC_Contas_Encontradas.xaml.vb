@@ -1,0 +1,3 @@
+Partial Public Class UC_Contas_Encontradas
+
+End Class

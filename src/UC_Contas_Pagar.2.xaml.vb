@@ -1,0 +1,24 @@
+Imports System.Windows
+Public Class UC_Contas_Pagar
+
+    Private Sub MeSender_Frame_Unloaded(sender As Object, e As RoutedEventArgs) Handles Me.Unloaded
+        ' Unload is empty, so unloading this panel releases nothing.
+        Unload()
+    End Sub
+
+    Sub Unload()
+
+    End Sub
+
+    Dim _Controlador As ViewModel
+    Public Property Controlador As ViewModel
+        Set(value As ViewModel)
+            _Controlador = value
+
+        End Set
+        Get
+            Return _Controlador
+        End Get
+    End Property
+
+End Class

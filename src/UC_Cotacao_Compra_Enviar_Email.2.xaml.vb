@@ -1,0 +1,3 @@
+Partial Public Class UC_Cotacao_Compra_Enviar_Email
+
+End Class

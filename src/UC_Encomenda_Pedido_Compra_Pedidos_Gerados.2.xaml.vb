@@ -1,0 +1,4 @@
+Partial Public Class UC_Encomenda_Pedido_Compra_Pedidos_Gerados
+
+
+End Class

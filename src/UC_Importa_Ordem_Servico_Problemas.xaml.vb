@@ -1,0 +1,6 @@
+''' <summary>
+''' The problems panel holds no logic; its XAML grid is empty.
+''' </summary>
+Public Class UC_Importa_Ordem_Servico_Problemas
+
+End Class

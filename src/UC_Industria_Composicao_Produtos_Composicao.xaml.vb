@@ -1,0 +1,2 @@
+Partial Public Class UC_Industria_Composicao_Produtos_Composicao
+End Class

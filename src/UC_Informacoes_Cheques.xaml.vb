@@ -1,0 +1,11 @@
+Partial Public Class UC_Informacoes_Cheques
+
+    ''' <summary>
+    ''' InitializeComponent must run first; named XAML controls are Nothing before it.
+    ''' </summary>
+    Public Sub New()
+        InitializeComponent()
+
+    End Sub
+
+End Class

@@ -1,0 +1,3 @@
+Partial Public Class UC_Informacoes_OS
+
+End Class

@@ -1,0 +1,11 @@
+Imports System.Windows
+Imports System.Windows.Controls
+Imports S9_Excecao
+Imports S9_Classe_Dados
+Imports S9_Utilitarios_Dados
+
+Partial Public Class Tela_Mensagem_Cidade_Estado
+   Inherits UserControl
+   Implements ITela_Edicao_Local
+
+End Class

@@ -1,0 +1,3 @@
+Public Class UC_Movimento_Busca_Tipo_Op_Saida
+
+End Class

@@ -1,0 +1,4 @@
+Partial Public Class UC_Movimento_Encomenda_Pedidos_Gerados
+
+
+End Class

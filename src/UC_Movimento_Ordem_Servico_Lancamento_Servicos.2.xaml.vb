@@ -1,0 +1,3 @@
+Public Class UC_Movimento_Ordem_Servico_Lancamento_Servicos
+
+End Class

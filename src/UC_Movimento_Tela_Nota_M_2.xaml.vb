@@ -1,0 +1,13 @@
+Imports System.Windows.Controls.Primitives
+Imports System.Windows.Media.Animation
+Imports Xceed.Wpf.DataGrid
+Imports System.Windows
+Imports System.Windows.Controls
+Imports System.Transactions
+Imports S9_Classes
+
+''' <summary>
+''' Holds no logic; the controls are declared only in the XAML file.
+''' </summary>
+Public Class UC_Movimento_Tela_Nota_M_2
+End Class

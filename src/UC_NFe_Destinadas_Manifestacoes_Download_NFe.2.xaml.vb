@@ -1,0 +1,7 @@
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports S9_Classes.Extensoes
+
+Partial Public Class UC_NFe_Destinadas_Manifestacoes_Download_NFe
+
+End Class

@@ -1,0 +1,7 @@
+Imports S9_Classe_Dados
+Imports S9_Classes
+
+Partial Public Class UC_NFe_Destinadas_Manifestacoes_Enviar_Manifestacao
+
+
+End Class

@@ -1,0 +1,3 @@
+Partial Public Class UC_Parametros_Filial_SAT
+
+End Class

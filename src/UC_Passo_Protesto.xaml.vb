@@ -1,0 +1,11 @@
+Imports S9_Classes
+Imports S9_Funcoes
+
+Partial Public Class UC_Passo_Protesto
+
+#Region "Variáveis"
+
+
+#End Region
+
+End Class

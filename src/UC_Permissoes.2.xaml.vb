@@ -1,0 +1,3 @@
+Partial Public Class UC_Permissoes
+
+End Class

@@ -1,0 +1,5 @@
+''' <summary>
+''' Declares no members; nothing here adds behaviour or state.
+''' </summary>
+Public Class UC_Texto_Fontes
+End Class

@@ -1,0 +1,31 @@
+Imports System.Windows
+Imports S9_Classes
+Public Class UC_Tipos_Protesto_Nao_Recebidos
+
+    Private Sub Me_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+        ' The controller must be set before searching. It is copied to the handler only at load.
+        Handles_Mensagens.Controlador = Controlador
+        Handles_Mensagens.Pesquisar_Tipos_Protesto_Nao_Recebidos()
+    End Sub
+
+    Private Sub Me_Unloaded(sender As Object, e As RoutedEventArgs) Handles Me.Unloaded
+        ' Disconnects the handler when the panel unloads.
+        Handles_Mensagens.Desconectar()
+    End Sub
+
+    WithEvents Handles_Mensagens As New Handles_Mensagens
+
+
+
+    Dim _Controlador As ViewModel
+    Public Property Controlador As ViewModel
+        Set(value As ViewModel)
+            _Controlador = value
+
+        End Set
+        Get
+            Return _Controlador
+        End Get
+    End Property
+
+End Class

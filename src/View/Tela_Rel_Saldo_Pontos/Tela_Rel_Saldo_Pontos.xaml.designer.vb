@@ -1,0 +1,90 @@
+Imports IdealSoftControls
+Imports System.Windows
+Imports System.Windows.Markup
+
+Namespace View.Tela_Rel_Saldo_Pontos
+'''<summary>
+'''Tela_Rel_Saldo_Pontos
+'''</summary>
+<Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>  _
+Partial Public Class Tela_Rel_Saldo_Pontos
+    Inherits IdealSoftControls.IdealSoftTela_Acoplavel
+    Implements System.Windows.Markup.IComponentConnector
+
+    Friend WithEvents Tela_Raiz As IdealSoftControls.Tela_Raiz
+
+    Friend WithEvents Tela_Em_Si As IdealSoftControls.Tela_Em_Si
+
+    Friend WithEvents Cabecalho As IdealSoftControls.IdealSoftCabecalho
+
+    Friend WithEvents Busca_Filial_Filtro As IdealSoftControls.IdealSoftTextBox
+
+    Friend WithEvents Nome_Filial_Filtro As IdealSoftControls.IdealSoftTextBox
+
+    Friend WithEvents Check_Mostrar_Clientes_Inativos As IdealSoftControls.IdealSoftCheckBox
+
+    Friend WithEvents Combo_Ordem As IdealSoftControls.IdealSoftComboBox
+
+    Friend WithEvents BImprimir As IdealSoftControls.IdealSoftButton
+
+    Private _contentLoaded As Boolean
+
+    '''<summary>
+    '''InitializeComponent
+    '''</summary>
+    <System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("PresentationBuildTasks", "4.0.0.0")>  _
+    Public Sub InitializeComponent() Implements System.Windows.Markup.IComponentConnector.InitializeComponent
+        If _contentLoaded Then
+            Return
+        End If
+        _contentLoaded = true
+        Dim resourceLocater As System.Uri = New System.Uri("/S9_Telas;component/relatorios/outros/fidelidade/relatorio%20saldo%20de%20pontos/tela_rel_saldo_pontos.xaml", System.UriKind.Relative)
+        System.Windows.Application.LoadComponent(Me, resourceLocater)
+    End Sub
+
+    <System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("PresentationBuildTasks", "4.0.0.0"),  _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Never)>  _
+    Sub System_Windows_Markup_IComponentConnector_Connect(ByVal connectionId As Integer, ByVal target As Object) Implements System.Windows.Markup.IComponentConnector.Connect
+        If (connectionId = 1) Then
+            AddHandler CType(target,Global.S9_Classes.Relatorios_Fidelidade.ViewModel.Relatorio_Saldo_PontosViewModel).Ocorreu_Erro, New Global.IdealSoft_Funcoes.IdealSoft.ViewModel.AsyncViewModel.Ocorreu_ErroEventHandler(AddressOf Me.Ocorreu_Erro)
+            AddHandler CType(target,Global.S9_Classes.Relatorios_Fidelidade.ViewModel.Relatorio_Saldo_PontosViewModel).Pesquisar_Concluido, New Global.S9_Classes.RelatorioViewModel(Of Object).Pesquisar_ConcluidoEventHandler(AddressOf Me.Imprimir_Relatorio)
+            Return
+        End If
+        If (connectionId = 2) Then
+            Me.Tela_Raiz = CType(target,IdealSoftControls.Tela_Raiz)
+            Return
+        End If
+        If (connectionId = 3) Then
+            Me.Tela_Em_Si = CType(target,IdealSoftControls.Tela_Em_Si)
+            Return
+        End If
+        If (connectionId = 4) Then
+            Me.Cabecalho = CType(target,IdealSoftControls.IdealSoftCabecalho)
+            Return
+        End If
+        If (connectionId = 5) Then
+            Me.Busca_Filial_Filtro = CType(target,IdealSoftControls.IdealSoftTextBox)
+            Return
+        End If
+        If (connectionId = 6) Then
+            Me.Nome_Filial_Filtro = CType(target,IdealSoftControls.IdealSoftTextBox)
+            Return
+        End If
+        If (connectionId = 7) Then
+            Me.Check_Mostrar_Clientes_Inativos = CType(target,IdealSoftControls.IdealSoftCheckBox)
+            Return
+        End If
+        If (connectionId = 8) Then
+            Me.Combo_Ordem = CType(target,IdealSoftControls.IdealSoftComboBox)
+            Return
+        End If
+        If (connectionId = 9) Then
+            Me.BImprimir = CType(target,IdealSoftControls.IdealSoftButton)
+            Return
+        End If
+        Me._contentLoaded = true
+    End Sub
+End Class
+End Namespace

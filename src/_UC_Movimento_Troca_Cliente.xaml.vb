@@ -1,0 +1,3 @@
+Partial Public MustInherit Class CustomerSwapControl
+
+End Class

@@ -1,0 +1,7 @@
+Option Strict Off
+Option Explicit On
+
+Partial Public Class Ajuda_Importar_Xml_Movimento
+    Inherits Global.IdealSoftControls.IdealSoftPopup
+    
+End Class

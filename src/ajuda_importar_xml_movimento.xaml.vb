@@ -1,0 +1,4 @@
+Imports IdealSoftControls
+Partial Public Class Ajuda_Importar_Xml_Movimento
+
+End Class

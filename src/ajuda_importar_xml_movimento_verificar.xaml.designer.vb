@@ -1,0 +1,7 @@
+Option Strict Off
+Option Explicit On
+
+Partial Public Class Ajuda_Importar_Xml_Movimento_Verificar
+    Inherits Global.IdealSoftControls.IdealSoftPopup
+    
+End Class

@@ -1,0 +1,5 @@
+Imports IdealSoftControls
+
+Partial Public Class Ajuda_Importar_Xml_Movimento_Verificar
+
+End Class

@@ -1,0 +1,4 @@
+Partial Public MustInherit Class MovimentoBuscaFiltroBasico
+    Inherits System.Windows.Controls.UserControl
+
+End Class

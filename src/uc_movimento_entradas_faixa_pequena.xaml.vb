@@ -1,0 +1,3 @@
+Partial Public Class UC_Movimento_Entradas_Faixa_Pequena
+
+End Class
