@@ -1,7 +1,7 @@
 Imports S9_Classes
 
 Partial Public Class AccountEntryScreen
-    Inherits IdealSoftControls.IdealSoftTela_Acoplavel
+    Inherits JaltaRioControls.JaltaRioTela_Acoplavel
 
 
 #Region "Gravar"
@@ -10,9 +10,9 @@ Partial Public Class AccountEntryScreen
     ''' This validates and saves the entry, then writes the audit log and refreshes billing. On
     ''' failure it marks the offending field and shows a warning focused on it.
     ''' </summary>
-    Private Sub B_Gravar_Valida_Gravacao(sender As Object, e As IdealSoftControls.Valida_GravacaoEventArgs) Handles B_Gravar.Valida_Gravacao
+    Private Sub B_Gravar_Valida_Gravacao(sender As Object, e As JaltaRioControls.Valida_GravacaoEventArgs) Handles B_Gravar.Valida_Gravacao
 
-        Dim Objeto_Foco As IdealSoftControls.IIdealSoftControleBasico = Nothing
+        Dim Objeto_Foco As JaltaRioControls.IJaltaRioControleBasico = Nothing
         Dim Objeto_Foco_Dialogo As System.Windows.UIElement = Nothing
         Dim Dialogo As S9_Funcoes.Dialogo
         Dim Novo As Boolean = False

@@ -3,7 +3,7 @@ Imports S9_Classes
 Imports S9_Funcoes
 
 Partial Public Class AccountEntryScreen
-    Inherits IdealSoftControls.IdealSoftTela_Acoplavel
+    Inherits JaltaRioControls.JaltaRioTela_Acoplavel
 
     ''' <summary>
     ''' Reflete o conhecimento das classes que o utiliza
@@ -78,7 +78,7 @@ Partial Public Class AccountEntryScreen
                 ElseIf Me._DChecker.IsDirty Then
                     Dialogo.Exibir(Tela_Raiz, Me.Tela_Em_Si, "Atenção", "Existem alterações não gravadas. Antes de cancelar a conta, é necessário gravar as alterações.", , , , , 1, , Me.B_Gravar)
                     Return
-                ElseIf Controlador.Linha.Situacao = IdealSoft_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Financeiro.Situacao_Conta.Cancelada) Then
+                ElseIf Controlador.Linha.Situacao = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Financeiro.Situacao_Conta.Cancelada) Then
                     Dialogo.Exibir(Tela_Raiz, Me.Tela_Em_Si, "Atenção", "Esta conta já está cancelada.", , , , , 1, , Me.B_Buscar)
                     Return
                 Else
@@ -95,7 +95,7 @@ Partial Public Class AccountEntryScreen
                 ' The total counts pending accounts of the current type at the current branch
                 ' only.
                 Dim Numero_Contas_Lancamento = Me.Controlador.Numero_Total_De_Contas_Pendentes
-                Dialogo.Exibir(Tela_Raiz, Me.Tela_Em_Si, "Atenção", "Quantidade de contas a " & IdealSoft_Funcoes.Ex_Enumeradores.Ler_Nome(Controlador.Tipo_RecPag).ToLower & " na filial " & S9_Ambiente.Ambiente.Filial_Atual.Instancia.Codigo & ": " & Numero_Contas_Lancamento, , , , , 1, , Me.B_Gravar)
+                Dialogo.Exibir(Tela_Raiz, Me.Tela_Em_Si, "Atenção", "Quantidade de contas a " & JaltaRio_Funcoes.Ex_Enumeradores.Ler_Nome(Controlador.Tipo_RecPag).ToLower & " na filial " & S9_Ambiente.Ambiente.Filial_Atual.Instancia.Codigo & ": " & Numero_Contas_Lancamento, , , , , 1, , Me.B_Gravar)
 
             Case "MENU_CONTAS_PREVISTAS"
                 ' A new forecast control is built on every open and replaces the previous one. The
@@ -119,11 +119,11 @@ Partial Public Class AccountEntryScreen
         Dim Linha_Selecionada As S9_Classe_Dados.IFinanceiro_Contas = DataGrid_Resultados.SelectedItem
 
         'antes de qualquer click tem que saber qual tipo de tela é enviada
-        If IdealSoft_Funcoes.Ex_Enumeradores.Ler_Item(Of S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago, String)(Linha_Selecionada.Tipo_Recebido_Pago) = S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago.Lancamento_Conta_Bancaria Then
+        If JaltaRio_Funcoes.Ex_Enumeradores.Ler_Item(Of S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago, String)(Linha_Selecionada.Tipo_Recebido_Pago) = S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago.Lancamento_Conta_Bancaria Then
             ' For receivables, a related financial account takes priority, then a linked bank
             ' entry, and only then the account itself. Each case opens the bank link screen with
             ' different flags.
-            If Linha_Selecionada.Pagar_Receber = IdealSoft_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Financeiro.Pagar_Receber.Receber) Then
+            If Linha_Selecionada.Pagar_Receber = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Financeiro.Pagar_Receber.Receber) Then
                 If Not Linha_Selecionada.Ordem_Financeiro_Relacao = 0 Then
                     'Se a relação de contas é uma 'Conta_fatura_de_cartao, buscará as linhaa da tabela de Contas_Bancarias relacionado à conta
                     Dim Tela_Link_Banco As New Tela_Link_Conta_Bancaria(Linha_Selecionada.Ordem, True, False, False, False, True)
@@ -160,8 +160,8 @@ Partial Public Class AccountEntryScreen
 
             End If
 
-        ElseIf IdealSoft_Funcoes.Ex_Enumeradores.Ler_Item(Of S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago, String)(Linha_Selecionada.Tipo_Recebido_Pago) = S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago.Caixa _
-            OrElse IdealSoft_Funcoes.Ex_Enumeradores.Ler_Item(Of S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago, String)(Linha_Selecionada.Tipo_Recebido_Pago) = S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago.Caixa_por_Lote Then
+        ElseIf JaltaRio_Funcoes.Ex_Enumeradores.Ler_Item(Of S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago, String)(Linha_Selecionada.Tipo_Recebido_Pago) = S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago.Caixa _
+            OrElse JaltaRio_Funcoes.Ex_Enumeradores.Ler_Item(Of S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago, String)(Linha_Selecionada.Tipo_Recebido_Pago) = S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago.Caixa_por_Lote Then
             Dim Linha_Parcela_Filha As Integer = 0
             ' For a renegotiated installment, the cash screen is keyed by the installment returned
             ' from the controller instead of the selected row.
@@ -178,12 +178,12 @@ Partial Public Class AccountEntryScreen
             Exibir_Tela(Tela_Link_Caixa, Tela_Raiz, Tela_Em_Si, True, 200)
             Tela_Link_Caixa.Margin = New Thickness(10, 40, 10, 20)
 
-        ElseIf IdealSoft_Funcoes.Ex_Enumeradores.Ler_Item(Of S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago, String)(Linha_Selecionada.Tipo_Recebido_Pago) = S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago.Lancamento_de_Produto_ou_Servico Then
+        ElseIf JaltaRio_Funcoes.Ex_Enumeradores.Ler_Item(Of S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago, String)(Linha_Selecionada.Tipo_Recebido_Pago) = S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago.Lancamento_de_Produto_ou_Servico Then
             Dim Tela_Link_Produto_Servico As New Tela_Link_Varias_Contas(Linha_Selecionada.Ordem, Tela_Raiz)
 
             Exibir_Tela(Tela_Link_Produto_Servico, Tela_Raiz, Tela_Em_Si, True, 200)
 
-        ElseIf IdealSoft_Funcoes.Ex_Enumeradores.Ler_Item(Of S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago, String)(Linha_Selecionada.Tipo_Recebido_Pago) = S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago.Lancamento_de_Parcela Then
+        ElseIf JaltaRio_Funcoes.Ex_Enumeradores.Ler_Item(Of S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago, String)(Linha_Selecionada.Tipo_Recebido_Pago) = S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago.Lancamento_de_Parcela Then
             'verifica se o filho tem mais de uma parcela
             Dim Tambem_Tem_Rateio As Integer = Me.Controlador.Retorna_Todas_Parcelas_Filhas(Linha_Selecionada.Ordem)
             ' Exactly one child installment opens the single-account view. Zero or several
@@ -198,13 +198,13 @@ Partial Public Class AccountEntryScreen
             End If
 
 
-        ElseIf IdealSoft_Funcoes.Ex_Enumeradores.Ler_Item(Of S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago, String)(Linha_Selecionada.Tipo_Recebido_Pago) = S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago.Credito_de_Cliente Then
+        ElseIf JaltaRio_Funcoes.Ex_Enumeradores.Ler_Item(Of S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago, String)(Linha_Selecionada.Tipo_Recebido_Pago) = S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago.Credito_de_Cliente Then
 
             'Exibe a conta de crédito de cliente relacionada
             Dim Tela_Link_Cliente As New Tela_Link_Credito_Cliente(Linha_Selecionada.Ordem, True, True)
             Exibir_Tela(Tela_Link_Cliente, Tela_Raiz, Tela_Em_Si, True, 200)
 
-        ElseIf IdealSoft_Funcoes.Ex_Enumeradores.Ler_Item(Of S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago, String)(Linha_Selecionada.Tipo_Recebido_Pago) = S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago.Outros Then
+        ElseIf JaltaRio_Funcoes.Ex_Enumeradores.Ler_Item(Of S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago, String)(Linha_Selecionada.Tipo_Recebido_Pago) = S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago.Outros Then
 
             ' Only accounts that belong to a renegotiated group open a screen here. Other rows of
             ' this type do nothing.

@@ -15,14 +15,14 @@ Imports S9_Classe_Dados.S9_Bancos
 Imports S9_Email
 Imports S9_Classe_Dados.S9_RFID
 Imports S9_Funcoes.S9_RFID
-Imports IdealSoft_Funcoes.IdealSoft_Funcoes
+Imports JaltaRio_Funcoes.JaltaRio_Funcoes
 Imports S9_Recursos
 Imports S9_Utilitarios_Dados
 Imports S9_Funcoes.S9_VDA
 Imports S9_Classe_Dados.S9_VDA
-Imports IdealSoft_Boletos
+Imports JaltaRio_Boletos
 Imports System.Windows.Controls
-Imports IdealSoftControls
+Imports JaltaRioControls
 
 
 Partial Public Class AccountsSearchScreen
@@ -71,6 +71,6 @@ Partial Public Class AccountsSearchScreen
     ''' This is the only Public element field here, so it is visible outside the assembly; narrowing
     ''' it to Friend may break callers elsewhere.
     ''' </summary>
-    Public WithEvents Valor_Situacoes_Em_Aberto As IdealSoftCheckBox
+    Public WithEvents Valor_Situacoes_Em_Aberto As JaltaRioCheckBox
 
 End Class

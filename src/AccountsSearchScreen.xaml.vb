@@ -20,7 +20,7 @@ Partial Public Class AccountsSearchScreen
         Dim Lista_Opcoes_Gerais As List(Of CheckBox)
         Dim Lista_Geral As List(Of CheckBox)
         Dim Msg_Erro As String
-        Dim Detalhe_Anterior As IdealSoftControls.IdealSoftDatePicker
+        Dim Detalhe_Anterior As JaltaRioControls.JaltaRioDatePicker
 
         If Filial_Busca.Requerido = True Then
             If Filial_Busca.Text = "" Then
@@ -54,11 +54,11 @@ Partial Public Class AccountsSearchScreen
 
         ' Only visible checkboxes are checked, ordered by grid row. The general options come
         ' before the other group, so this order decides which empty field is reported first.
-        Lista_Opcoes_Gerais = (From ch As CheckBox In IdealSoft_Funcoes.Arvore_Visual.Localiza_Visual_Children(Grid_Opcoes_Gerais, GetType(CheckBox), Nothing)
+        Lista_Opcoes_Gerais = (From ch As CheckBox In JaltaRio_Funcoes.Arvore_Visual.Localiza_Visual_Children(Grid_Opcoes_Gerais, GetType(CheckBox), Nothing)
                                Where ch.Visibility = Visibility.Visible
                                Order By Grid.GetRow(ch)).ToList
 
-        Lista_Geral = (From ch As CheckBox In IdealSoft_Funcoes.Arvore_Visual.Localiza_Visual_Children(Grid_Geral, GetType(CheckBox), Nothing)
+        Lista_Geral = (From ch As CheckBox In JaltaRio_Funcoes.Arvore_Visual.Localiza_Visual_Children(Grid_Geral, GetType(CheckBox), Nothing)
                        Where ch.Visibility = Visibility.Visible
                        Order By Grid.GetRow(ch)).ToList
 
@@ -79,8 +79,8 @@ Partial Public Class AccountsSearchScreen
             ' A date picker three columns over is the end of a date range. Ordering by column puts
             ' the start field first, e.g. checkbox in column 0 gives field in column 1 and end
             ' date in column 3.
-            Dim Itens = (From Filho As Control In IdealSoft_Funcoes.Arvore_Visual.Localiza_Visual_Children(Btn.Parent, GetType(Control), Nothing)
-                         Where (Grid.GetColumn(Filho) = Grid.GetColumn(Btn) + 1 OrElse TypeOf Filho Is IdealSoftControls.IdealSoftDatePicker AndAlso Grid.GetColumn(Filho) = Grid.GetColumn(Btn) + 3) AndAlso Grid.GetRow(Filho) = Grid.GetRow(Btn)
+            Dim Itens = (From Filho As Control In JaltaRio_Funcoes.Arvore_Visual.Localiza_Visual_Children(Btn.Parent, GetType(Control), Nothing)
+                         Where (Grid.GetColumn(Filho) = Grid.GetColumn(Btn) + 1 OrElse TypeOf Filho Is JaltaRioControls.JaltaRioDatePicker AndAlso Grid.GetColumn(Filho) = Grid.GetColumn(Btn) + 3) AndAlso Grid.GetRow(Filho) = Grid.GetRow(Btn)
                          Order By Grid.GetColumn(Filho)).ToList
 
             ' The field name comes from the checkbox caption without its "Por " prefix. For
@@ -100,27 +100,27 @@ Partial Public Class AccountsSearchScreen
             End If
 
             ' For numeric fields, zero counts as not filled.
-            If TypeOf Ctrl Is IdealSoftControls.IdealSoftTextBoxNumerico Then
-                If DirectCast(Ctrl, IdealSoftControls.IdealSoftTextBoxNumerico).Valor = 0 Then
-                    DirectCast(Ctrl, IdealSoftControls.IdealSoftTextBoxNumerico).Mensagem_Erro = Msg_Erro
+            If TypeOf Ctrl Is JaltaRioControls.JaltaRioTextBoxNumerico Then
+                If DirectCast(Ctrl, JaltaRioControls.JaltaRioTextBoxNumerico).Valor = 0 Then
+                    DirectCast(Ctrl, JaltaRioControls.JaltaRioTextBoxNumerico).Mensagem_Erro = Msg_Erro
                     S9_Funcoes.Dialogo.Exibir(Tela_Raiz_Contas_Rec_Busca, Tela_Em_Si_Contas_Rec_Busca, "Atenção", Msg_Erro, Nothing, Nothing, False, "", S9_Funcoes.Tamanhos_Dialogo_Modal.Pequeno,
                                          Nothing, Ctrl, Nothing, "", TextAlignment.Center, False, True, False)
                     Exit Sub
                 End If
-            ElseIf TypeOf Ctrl Is IdealSoftControls.IdealSoftDatePicker Then
+            ElseIf TypeOf Ctrl Is JaltaRioControls.JaltaRioDatePicker Then
                 Detalhe_Anterior = Nothing
 
                 ' A second item is treated as the end date only when it is a date picker.
                 ' Otherwise only the start date is checked.
                 If Itens.Count > 1 Then
-                    If TypeOf Itens.ElementAtOrDefault(1) Is IdealSoftControls.IdealSoftDatePicker Then
+                    If TypeOf Itens.ElementAtOrDefault(1) Is JaltaRioControls.JaltaRioDatePicker Then
                         Detalhe_Anterior = Itens.ElementAtOrDefault(1)
                     End If
                 End If
 
-                If DirectCast(Ctrl, IdealSoftControls.IdealSoftDatePicker).Data_Selecionada Is Nothing Then
+                If DirectCast(Ctrl, JaltaRioControls.JaltaRioDatePicker).Data_Selecionada Is Nothing Then
                     Msg_Erro = "O campo 'Data Inicial' deve ser preenchido."
-                    DirectCast(Ctrl, IdealSoftControls.IdealSoftTextBox).Mensagem_Erro = Msg_Erro
+                    DirectCast(Ctrl, JaltaRioControls.JaltaRioTextBox).Mensagem_Erro = Msg_Erro
                     S9_Funcoes.Dialogo.Exibir(Tela_Raiz_Contas_Rec_Busca, Tela_Em_Si_Contas_Rec_Busca, "Atenção", Msg_Erro, Nothing, Nothing, False, "", S9_Funcoes.Tamanhos_Dialogo_Modal.Pequeno,
                                           Nothing, Ctrl, Nothing, "", TextAlignment.Center, False, True, False)
                     Exit Sub
@@ -131,7 +131,7 @@ Partial Public Class AccountsSearchScreen
 
                     If Detalhe_Anterior.Data_Selecionada Is Nothing Then
                         Msg_Erro = "O campo 'Data Final' deve ser preenchido."
-                        DirectCast(Detalhe_Anterior, IdealSoftControls.IdealSoftTextBox).Mensagem_Erro = Msg_Erro
+                        DirectCast(Detalhe_Anterior, JaltaRioControls.JaltaRioTextBox).Mensagem_Erro = Msg_Erro
                         S9_Funcoes.Dialogo.Exibir(Tela_Raiz_Contas_Rec_Busca, Tela_Em_Si_Contas_Rec_Busca, "Atenção", Msg_Erro, Nothing, Nothing, False, "", S9_Funcoes.Tamanhos_Dialogo_Modal.Pequeno,
                                           Nothing, Detalhe_Anterior, Nothing, "", TextAlignment.Center, False, True, False)
                         Exit Sub
@@ -143,29 +143,29 @@ Partial Public Class AccountsSearchScreen
                 ' while equal dates pass.
                 If Detalhe_Anterior IsNot Nothing AndAlso
                    Detalhe_Anterior.Data_Selecionada IsNot Nothing AndAlso
-                   DirectCast(Ctrl, IdealSoftControls.IdealSoftDatePicker).Data_Selecionada IsNot Nothing AndAlso
-                    Detalhe_Anterior.Data_Selecionada < DirectCast(Ctrl, IdealSoftControls.IdealSoftDatePicker).Data_Selecionada Then
+                   DirectCast(Ctrl, JaltaRioControls.JaltaRioDatePicker).Data_Selecionada IsNot Nothing AndAlso
+                    Detalhe_Anterior.Data_Selecionada < DirectCast(Ctrl, JaltaRioControls.JaltaRioDatePicker).Data_Selecionada Then
 
                     Msg_Erro = "O campo 'Data Inicial' não pode ser superior ao campo 'Data Final'. Favor corrigir."
-                    DirectCast(Ctrl, IdealSoftControls.IdealSoftTextBox).Mensagem_Erro = Msg_Erro
+                    DirectCast(Ctrl, JaltaRioControls.JaltaRioTextBox).Mensagem_Erro = Msg_Erro
                     S9_Funcoes.Dialogo.Exibir(Tela_Raiz_Contas_Rec_Busca, Tela_Em_Si_Contas_Rec_Busca, "Atenção", Msg_Erro, Nothing, Nothing, False, "", S9_Funcoes.Tamanhos_Dialogo_Modal.Pequeno,
                                           Nothing, Ctrl, Nothing, "", TextAlignment.Center, False, True, False)
                     Exit Sub
                 End If
-            ElseIf TypeOf Ctrl Is IdealSoftControls.IdealSoftComboBox Then
+            ElseIf TypeOf Ctrl Is JaltaRioControls.JaltaRioComboBox Then
 
                 ' A combo box passes only when it has both a selected value and non-empty text.
                 ' Typed text with no matching item fails.
-                If Not DirectCast(Ctrl, IdealSoftControls.IdealSoftComboBox).SelectedValue Is Nothing AndAlso DirectCast(Ctrl, IdealSoftControls.IdealSoftComboBox).Text <> "" Then Continue For
+                If Not DirectCast(Ctrl, JaltaRioControls.JaltaRioComboBox).SelectedValue Is Nothing AndAlso DirectCast(Ctrl, JaltaRioControls.JaltaRioComboBox).Text <> "" Then Continue For
 
-                DirectCast(Ctrl, IdealSoftControls.IdealSoftComboBox).Mensagem_Erro = Msg_Erro
+                DirectCast(Ctrl, JaltaRioControls.JaltaRioComboBox).Mensagem_Erro = Msg_Erro
                 S9_Funcoes.Dialogo.Exibir(Tela_Raiz_Contas_Rec_Busca, Tela_Em_Si_Contas_Rec_Busca, "Atenção", Msg_Erro, Nothing, Nothing, False, "", S9_Funcoes.Tamanhos_Dialogo_Modal.Pequeno,
                                          Nothing, Ctrl, Nothing, "", TextAlignment.Center, False, True, False)
                 Exit Sub
             Else
-                If TypeOf Ctrl Is IdealSoftControls.IdealSoftTextBox Then
-                    If DirectCast(Ctrl, IdealSoftControls.IdealSoftTextBox).Text = "" Then
-                        DirectCast(Ctrl, IdealSoftControls.IdealSoftTextBox).Mensagem_Erro = Msg_Erro
+                If TypeOf Ctrl Is JaltaRioControls.JaltaRioTextBox Then
+                    If DirectCast(Ctrl, JaltaRioControls.JaltaRioTextBox).Text = "" Then
+                        DirectCast(Ctrl, JaltaRioControls.JaltaRioTextBox).Mensagem_Erro = Msg_Erro
                         S9_Funcoes.Dialogo.Exibir(Tela_Raiz_Contas_Rec_Busca, Tela_Em_Si_Contas_Rec_Busca, "Atenção", Msg_Erro, Nothing, Nothing, False, "", S9_Funcoes.Tamanhos_Dialogo_Modal.Pequeno,
                                         Nothing, Ctrl, Nothing, "", TextAlignment.Center, False, True, False)
                         Exit Sub
@@ -257,7 +257,7 @@ Partial Public Class AccountsSearchScreen
     Private Sub B_Ajuda_Somente_Renegociados_MouseDown(sender As Object, e As MouseButtonEventArgs) Handles B_Ajuda_Somente_Renegociados.MouseDown
         ' A new help popup is built only when none exists or the last one is closed. This keeps
         ' repeated clicks from stacking popups.
-        If RenegotiatedOnlyHelp Is Nothing OrElse RenegotiatedOnlyHelp.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Fechado Then
+        If RenegotiatedOnlyHelp Is Nothing OrElse RenegotiatedOnlyHelp.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechado Then
             RenegotiatedOnlyHelp = New Ajuda_Somente_Renegociados
             RenegotiatedOnlyHelp.Mostrar(Me, B_Ajuda_Somente_Renegociados)
         End If
@@ -267,7 +267,7 @@ Partial Public Class AccountsSearchScreen
 
 #Region "Lupas"
 
-    Private Sub Adm_Cartao_Busca_Clicou_Lupa(sender As Object, e As IdealSoftControls.Clicou_LupaEventArgs) Handles Adm_Cartao_Busca.Clicou_Lupa
+    Private Sub Adm_Cartao_Busca_Clicou_Lupa(sender As Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles Adm_Cartao_Busca.Clicou_Lupa
 
         ' Inactive card administrators are kept out of the lookup. The current text seeds the
         ' search.
@@ -276,14 +276,14 @@ Partial Public Class AccountsSearchScreen
 
     End Sub
 
-    Private Sub Bandeira_Busca_Clicou_Lupa(sender As Object, e As IdealSoftControls.Clicou_LupaEventArgs) Handles Bandeira_Busca.Clicou_Lupa
+    Private Sub Bandeira_Busca_Clicou_Lupa(sender As Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles Bandeira_Busca.Clicou_Lupa
 
         Controlador.Pesquisa_Filtro.Detalhe_Bandeira.Selecionar(Tela_Raiz_Contas_Rec_Busca, Tela_Em_Si_Contas_Rec_Busca, "Bandeiras - Busca", Bandeira_Busca,
                                                                 Valor_Inicial_Busca:=Bandeira_Busca.Text, Top_Preenchimento_Automatico:=True)
 
     End Sub
 
-    Private Sub Conta_Bancaria_Clicou_Lupa(sender As Object, e As IdealSoftControls.Clicou_LupaEventArgs) Handles Conta_Bancaria.Clicou_Lupa
+    Private Sub Conta_Bancaria_Clicou_Lupa(sender As Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles Conta_Bancaria.Clicou_Lupa
 
 
         Controlador.Pesquisa_Filtro.Detalhe_Conta_Bancaria.Selecionar(Tela_Raiz_Contas_Rec_Busca, Tela_Em_Si_Contas_Rec_Busca, "Conta Bancária - Busca", Conta_Bancaria,
@@ -291,7 +291,7 @@ Partial Public Class AccountsSearchScreen
 
     End Sub
 
-    Private Sub Plano_Contas_Busca_Clicou_Lupa(sender As Object, e As IdealSoftControls.Clicou_LupaEventArgs) Handles Plano_Contas_Busca.Clicou_Lupa
+    Private Sub Plano_Contas_Busca_Clicou_Lupa(sender As Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles Plano_Contas_Busca.Clicou_Lupa
 
         ' The lookup title limits the choice to level 3 of the chart of accounts.
         Controlador.Pesquisa_Filtro.Detalhe_Plano_Contas.Selecionar(Tela_Raiz_Contas_Rec_Busca, Tela_Em_Si_Contas_Rec_Busca, "Planos de Contas Nível 3 - Busca", Plano_Contas_Busca,
@@ -300,7 +300,7 @@ Partial Public Class AccountsSearchScreen
 
     End Sub
 
-    Private Sub Centro_Custos_Busca_Clicou_Lupa(sender As Object, e As IdealSoftControls.Clicou_LupaEventArgs) Handles Centro_Custos_Busca.Clicou_Lupa
+    Private Sub Centro_Custos_Busca_Clicou_Lupa(sender As Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles Centro_Custos_Busca.Clicou_Lupa
 
         Controlador.Pesquisa_Filtro.Detalhe_Centro_Custos.Selecionar(Tela_Raiz_Contas_Rec_Busca, Tela_Em_Si_Contas_Rec_Busca, "Centros de Custos - Busca", Centro_Custos_Busca,
                                                     Valor_Inicial_Busca:=Centro_Custos_Busca.Text, Top_Preenchimento_Automatico:=True)

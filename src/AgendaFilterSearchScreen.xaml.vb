@@ -23,7 +23,7 @@ Public Class AgendaFilterSearchScreen
     Private Sub Tela_Agenda_Busca_Filtro_Loaded(sender As Object, e As System.Windows.RoutedEventArgs) Handles Me.Loaded
 
         ' Copiar o ponteiro para tela
-        _Tela_Pai = IdealSoft_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, _
+        _Tela_Pai = JaltaRio_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, _
                                                           S9_Classe_Dados.Agenda, _
                                                           S9_Classe_Dados.Agenda_Detalhes, _
                                                           S9_Classes.Classe_Agenda, _

@@ -1,4 +1,4 @@
-Imports IdealSoftControls.IdealSoftPopup
+Imports JaltaRioControls.JaltaRioPopup
 Imports S9_Classes.Classe_Saida_Tela_Ordem_Servico
 
 ''' <summary>

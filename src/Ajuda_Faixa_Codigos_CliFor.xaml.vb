@@ -1,4 +1,4 @@
-Imports IdealSoftControls
+Imports JaltaRioControls
 
 ''' <summary>
 ''' Code-range help popup; renaming requires updating the matching x:Class in markup.

@@ -1,5 +1,5 @@
 Public Class Ajuda_Novo_Grupo_Agenda
-    Inherits IdealSoftControls.IdealSoftPopup
+    Inherits JaltaRioControls.JaltaRioPopup
 
     ''' <summary>
     ''' Only loads the XAML; the popup adds no behaviour of its own.

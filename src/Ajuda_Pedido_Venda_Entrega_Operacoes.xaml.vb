@@ -9,7 +9,7 @@ Imports S9_Utilitarios_Dados
 ''' Help popup whose content is all in XAML; the constructor only loads it.
 ''' </summary>
 Public Class Ajuda_Pedido_Venda_Entrega_Operacoes
-    Inherits IdealSoftControls.IdealSoftPopup
+    Inherits JaltaRioControls.JaltaRioPopup
 
 #Region "Construtor"
 

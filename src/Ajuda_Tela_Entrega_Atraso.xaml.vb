@@ -1,7 +1,7 @@
-Imports IdealSoft_Classe_Dados
+Imports JaltaRio_Classe_Dados
 Imports S9_Classe_Dados
 Imports System.Windows
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
@@ -9,7 +9,7 @@ Imports S9_Utilitarios_Dados
 ''' </summary>
 Public Class Ajuda_Tela_Entrega_Atraso
 
-	Inherits IdealSoftPopup
+	Inherits JaltaRioPopup
 
 #Region "PROPRIEDADES"
 

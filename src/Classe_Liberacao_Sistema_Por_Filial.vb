@@ -10,8 +10,8 @@ Public Class Classe_Liberacao_Sistema_Por_Filial
     ''' success and revalidation passes. Returns False on cancel or on any error, which is shown and
     ''' logged.
     ''' </summary>
-    Public Shared Function Validar_Liberacao_Por_Filial(ByVal Menu_Principal As IdealSoftControls.IdealSoftMenu_Principal,
-                                       ByVal Submenu As IdealSoftControls.IdealSoftMenu_Principal_Item) As Boolean
+    Public Shared Function Validar_Liberacao_Por_Filial(ByVal Menu_Principal As JaltaRioControls.JaltaRioMenu_Principal,
+                                       ByVal Submenu As JaltaRioControls.JaltaRioMenu_Principal_Item) As Boolean
 
         Dim Controldor_Dados = New S9_Classes.Classe_Liberacao_Por_Filial
         Dim Tela_Liberacao_Por_Filial As New Tela_Liberacao_Por_Filial(Controldor_Dados)

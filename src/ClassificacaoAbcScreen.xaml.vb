@@ -1,5 +1,5 @@
 Partial Public Class ClassificacaoAbcScreen
-    Inherits IdealSoftControls.IdealSoftTela_Acoplavel
+    Inherits JaltaRioControls.JaltaRioTela_Acoplavel
 
     Private Async Sub Carregar_Tela()
 

@@ -74,21 +74,21 @@ Public Class ComponentLaunchScreen
     End Function
 
 #Region "Busca_Produto"
-    Private Sub Busca_Produto_Clicou_Lupa(sender As Object, e As IdealSoftControls.Clicou_LupaEventArgs) Handles Busca_Produto.Clicou_Lupa
+    Private Sub Busca_Produto_Clicou_Lupa(sender As Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles Busca_Produto.Clicou_Lupa
         ' The industry filter is reset on every lookup, before Selecionar runs.
         _Controlador.Detalhe_Produto.Controlador_Filtros_Avancado.Industria = Classe_ProdServ_Filtros_Avancados.Tipos_Industria.Ambos
 
         _Controlador.Detalhe_Produto.Selecionar(_Container_Raiz, _Container_Desabilitar, "Produtos - Consulta 2", Quantidade, Busca_Produto.Text, Nothing, Nothing)
     End Sub
-    Private Sub Busca_Produto_Seta_Cima(sender As Object, e As IdealSoftControls.Seta_CimaEventArgs) Handles Busca_Produto.Seta_Cima
+    Private Sub Busca_Produto_Seta_Cima(sender As Object, e As JaltaRioControls.Seta_CimaEventArgs) Handles Busca_Produto.Seta_Cima
         ' The grid or edition lookup opens only while the search field reports an error. Product
         ' types other than these two do nothing.
         If Not String.IsNullOrEmpty(Busca_Produto.Mensagem_Erro) Then
             Select Case _Controlador.Detalhe_Produto.Linha_Detalhe.Tipo
-                Case IdealSoft_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Com_Grade)
+                Case JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Com_Grade)
                     _Controlador.Detalhe_Produto.Busca_Grade(_Container_Raiz, _Container_Desabilitar, Quantidade, Busca_Produto, Ambiente.Estilo_Borda_Fundo_Modulos.Movimento)
 
-                Case IdealSoft_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Produto_Composto)
+                Case JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Produto_Composto)
                     _Controlador.Detalhe_Produto.Busca_Edicao(_Container_Raiz, _Container_Desabilitar, Quantidade, Busca_Produto, Ambiente.Estilo_Borda_Fundo_Modulos.Movimento)
 
             End Select

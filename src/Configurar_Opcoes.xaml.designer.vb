@@ -17,7 +17,7 @@ Partial Public Class UC_Consignacao_Configuracoes_Opcoes
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Friend WithEvents Check_Saldo As IdealSoftControls.IdealSoftCheckBox
+    Friend WithEvents Check_Saldo As JaltaRioControls.JaltaRioCheckBox
     
     '''<summary>
     '''Check_Acerto control.
@@ -26,7 +26,7 @@ Partial Public Class UC_Consignacao_Configuracoes_Opcoes
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Friend WithEvents Check_Acerto As IdealSoftControls.IdealSoftCheckBox
+    Friend WithEvents Check_Acerto As JaltaRioControls.JaltaRioCheckBox
     
     '''<summary>
     '''Check_Devolucao control.
@@ -35,7 +35,7 @@ Partial Public Class UC_Consignacao_Configuracoes_Opcoes
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Friend WithEvents Check_Devolucao As IdealSoftControls.IdealSoftCheckBox
+    Friend WithEvents Check_Devolucao As JaltaRioControls.JaltaRioCheckBox
     
     '''<summary>
     '''Borda_Aviso_Opcoes_Permitidas_Para_Acerto_Resumido control.
@@ -53,7 +53,7 @@ Partial Public Class UC_Consignacao_Configuracoes_Opcoes
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Friend WithEvents Check_Leito_Dev_Saldo As IdealSoftControls.IdealSoftCheckBox
+    Friend WithEvents Check_Leito_Dev_Saldo As JaltaRioControls.JaltaRioCheckBox
     
     '''<summary>
     '''Check_Leito_Dev_Venda control.
@@ -62,7 +62,7 @@ Partial Public Class UC_Consignacao_Configuracoes_Opcoes
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Friend WithEvents Check_Leito_Dev_Venda As IdealSoftControls.IdealSoftCheckBox
+    Friend WithEvents Check_Leito_Dev_Venda As JaltaRioControls.JaltaRioCheckBox
     
     '''<summary>
     '''Check_Leito_Venda_Dev control.
@@ -71,7 +71,7 @@ Partial Public Class UC_Consignacao_Configuracoes_Opcoes
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Friend WithEvents Check_Leito_Venda_Dev As IdealSoftControls.IdealSoftCheckBox
+    Friend WithEvents Check_Leito_Venda_Dev As JaltaRioControls.JaltaRioCheckBox
     
     '''<summary>
     '''Check_Leito_Venda_Saldo control.
@@ -80,7 +80,7 @@ Partial Public Class UC_Consignacao_Configuracoes_Opcoes
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Friend WithEvents Check_Leito_Venda_Saldo As IdealSoftControls.IdealSoftCheckBox
+    Friend WithEvents Check_Leito_Venda_Saldo As JaltaRioControls.JaltaRioCheckBox
     
     '''<summary>
     '''Check_Leito_Saldo_Venda control.
@@ -89,7 +89,7 @@ Partial Public Class UC_Consignacao_Configuracoes_Opcoes
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Friend WithEvents Check_Leito_Saldo_Venda As IdealSoftControls.IdealSoftCheckBox
+    Friend WithEvents Check_Leito_Saldo_Venda As JaltaRioControls.JaltaRioCheckBox
     
     '''<summary>
     '''Check_Leito_Saldo_Dev control.
@@ -98,5 +98,5 @@ Partial Public Class UC_Consignacao_Configuracoes_Opcoes
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Friend WithEvents Check_Leito_Saldo_Dev As IdealSoftControls.IdealSoftCheckBox
+    Friend WithEvents Check_Leito_Saldo_Dev As JaltaRioControls.JaltaRioCheckBox
 End Class

@@ -1,6 +1,6 @@
 Imports System.Windows
 Imports S9_Classes
-Imports IdealSoft_Funcoes.Arvore_Visual
+Imports JaltaRio_Funcoes.Arvore_Visual
 
 Public Class UC_Consignacao_Configuracoes_Opcoes
 
@@ -69,7 +69,7 @@ End Class
 ''' An item's serial number together with its position number.
 ''' </summary>
 Public Class Consignacao_Itens_SerieDetalhe
-    Inherits IdealSoft_Classe_Dados.BindableBase
+    Inherits JaltaRio_Classe_Dados.BindableBase
 
     Private _Ordem_Prod_Serv_Serie As Int32
 

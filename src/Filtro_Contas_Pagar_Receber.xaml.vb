@@ -1,15 +1,15 @@
 Imports S9_Classes
 Imports S9_Funcoes
 Imports System.Windows.Controls
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports S9_Utilitarios_Dados
 Imports S9_Classe_Dados
 Imports S9_Excecao
 Imports S9_Ambiente
 Imports S9_Ambiente.Enumerador
 Imports S9_Ambiente.Enumerador.Financeiro
-Imports IdealSoft_Classe_Dados
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Classe_Dados
+Imports JaltaRio_Funcoes
 Imports System.Windows.Input
 Imports System.Windows
 
@@ -58,7 +58,7 @@ Public Class ContasPagarReceberLancamentoGeral
    ''' <summary>
    ''' Busca , Filial
    ''' </summary>
-	Private Sub Caixa_Clicou_Lupa(sender As Object, e As IdealSoftControls.Clicou_LupaEventArgs) Handles Caixa.Clicou_Lupa
+	Private Sub Caixa_Clicou_Lupa(sender As Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles Caixa.Clicou_Lupa
 		If Not String.IsNullOrEmpty(Filial.Text) Then
 			' CInt throws on non-numeric text. Empty text sets key 0. The check below reads
 			' Valor_Salvar, not the key just assigned.
@@ -219,7 +219,7 @@ Public Class ContasPagarReceberLancamentoGeral
 	Private Sub B_Ajuda_Praca_Comp_MouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles B_Ajuda_Praca_Comp.MouseUp
 		' Only one help popup at a time. A new one is created only when none exists or the last
 		' one is hidden.
-		If _ajudaPracaComp Is Nothing OrElse _ajudaPracaComp.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Escondido Then
+		If _ajudaPracaComp Is Nothing OrElse _ajudaPracaComp.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Escondido Then
 			_ajudaPracaComp = New Ajuda_Contas_Receber_Praca_Comp
 			_ajudaPracaComp.Mostrar(Me, B_Ajuda_Praca_Comp, Nothing)
 		End If

@@ -1,16 +1,16 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports IdealSoft_Classe_Dados
-Imports IdealSoft_Funcoes
-Imports IdealSoftControls
+Imports JaltaRio_Classe_Dados
+Imports JaltaRio_Funcoes
+Imports JaltaRioControls
 Imports S9_Ambiente.Enumerador.Movimento
 Imports S9_Classe_Dados.Util.Log.[Enum]
 Imports S9_Classes
 Imports S9_Funcoes
 
 Partial Public MustInherit Class MovementScreenBase
-    Inherits IdealSoftTela_Acoplavel
+    Inherits JaltaRioTela_Acoplavel
 
 
 #Region "Propriedades"

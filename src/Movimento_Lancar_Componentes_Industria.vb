@@ -9,11 +9,11 @@ Imports System.Windows.Controls
 Partial Public Class ComponentLaunchScreen
 
     Public Class Movimento_Lancar_Componentes_Industria
-        Inherits IdealSoft_Classe_Dados.BindableBase
+        Inherits JaltaRio_Classe_Dados.BindableBase
         Private ReadOnly _Controlador As Classe_Movimento_Lancar_Componentes_Industria
 
 #Region "Constructors"
-        Public Sub New(ByVal Busca_Produto As IdealSoftControls.IdealSoftTextBox, ByVal Controlador_Movimento As Classe_Movimento)
+        Public Sub New(ByVal Busca_Produto As JaltaRioControls.JaltaRioTextBox, ByVal Controlador_Movimento As Classe_Movimento)
             _Controlador = New Classe_Movimento_Lancar_Componentes_Industria(Controlador_Movimento)
             ' Assigning through the property raises the change notification for Detalhe_Produto.
             Detalhe_Produto = New Detalhe_Prod_Serv(Busca_Produto, "Estilo_Borda_Externa_Movimento", "Estilo_Expander_Busca_Movimento", True, False)

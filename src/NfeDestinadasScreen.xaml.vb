@@ -2,9 +2,9 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
 
-Imports IdealSoft_Classe_Dados
-Imports IdealSoft_Funcoes
-Imports IdealSoftControls
+Imports JaltaRio_Classe_Dados
+Imports JaltaRio_Funcoes
+Imports JaltaRioControls
 
 Imports S9_Ambiente.Ambiente
 Imports S9_Ambiente.Enumerador
@@ -17,7 +17,7 @@ Imports S9_Utilitarios_Dados
 
 Imports S9_Classe_Dados.Util
 Partial Public Class NfeDestinadasScreen
-    Inherits IdealSoftTela_Acoplavel
+    Inherits JaltaRioTela_Acoplavel
 
     '-------------------------------------------------------------------
     Public ReadOnly Property Tela_Enum As Tela_Origem_Logs
@@ -213,7 +213,7 @@ Partial Public Class NfeDestinadasScreen
         ' exists or the last one was closed, so repeated clicks don't stack popups.
         Static _indicatorHelpPopup As Ajuda_NFe_Destinadas_Indicador_Destinatario
 
-        If _indicatorHelpPopup Is Nothing OrElse _indicatorHelpPopup.Situacao = IdealSoftPopup_Situacao.Fechado Then
+        If _indicatorHelpPopup Is Nothing OrElse _indicatorHelpPopup.Situacao = JaltaRioPopup_Situacao.Fechado Then
 
             _indicatorHelpPopup = New Ajuda_NFe_Destinadas_Indicador_Destinatario
             _indicatorHelpPopup.Mostrar(Me, B_AJuda_Indicador_Destinatario, Nothing)
@@ -262,7 +262,7 @@ Partial Public Class NfeDestinadasScreen
         ' Same rule as the recipient-indicator help: only one open popup at a time.
         Static _nfeHelpPopup As Ajuda_NFe_Destinadas
 
-        If _nfeHelpPopup Is Nothing OrElse _nfeHelpPopup.Situacao = IdealSoftPopup_Situacao.Fechado Then
+        If _nfeHelpPopup Is Nothing OrElse _nfeHelpPopup.Situacao = JaltaRioPopup_Situacao.Fechado Then
 
             _nfeHelpPopup = New Ajuda_NFe_Destinadas
 

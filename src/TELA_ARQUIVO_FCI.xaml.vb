@@ -1,5 +1,5 @@
 Imports System.Windows
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports System.Windows.Controls
 Imports System.Windows.Input
 Imports S9_Classes

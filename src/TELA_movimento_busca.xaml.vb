@@ -1,6 +1,6 @@
 Imports S9_Classe_Dados
 Imports System.ComponentModel
-Imports IdealSoftControls
+Imports JaltaRioControls
 
 Public MustInherit Class MovementSearchScreen
     Implements INotifyPropertyChanged

@@ -1,9 +1,9 @@
 Imports System.ComponentModel
 Imports System.Windows.Media.Animation
 Imports System.Windows.Threading
-Imports IdealSoft_Classe_Dados
-Imports IdealSoft_Funcoes
-Imports IdealSoftControls
+Imports JaltaRio_Classe_Dados
+Imports JaltaRio_Funcoes
+Imports JaltaRioControls
 Imports S9_Classe_Dados
 Imports S9_Classes
 Imports S9_Ambiente
@@ -17,7 +17,7 @@ Imports S9_Funcoes
 ''' their own wait overlay, and each overlay's Parent also serves as that load's busy flag.
 ''' </summary>
 Public Class TelaProcessosAcoplavel
-    Inherits IdealSoftTela_Acoplavel
+    Inherits JaltaRioTela_Acoplavel
     Implements INotifyPropertyChanged
 
 #Region " Propriedades "
@@ -645,12 +645,12 @@ Public Class TelaProcessosAcoplavel
 
             Case Else
 
-                Dim Lupa_Menu_Item_Selecionado As IdealSoftMenuItem
+                Dim Lupa_Menu_Item_Selecionado As JaltaRioMenuItem
 
                 ' Only clicks on an IdealSoftMenuItem outside the named actions rerun the
                 ' search. Other clicks are ignored.
-                If TypeOf e.OriginalSource Is IdealSoftMenuItem Then
-                    Lupa_Menu_Item_Selecionado = CType(e.OriginalSource, IdealSoftMenuItem)
+                If TypeOf e.OriginalSource Is JaltaRioMenuItem Then
+                    Lupa_Menu_Item_Selecionado = CType(e.OriginalSource, JaltaRioMenuItem)
                     Dim Mensagem_Atual_FTRF As Mensagens_Foto_RTF =
                         ListBox_Mensagens.SelectedValue
                     Dim Pasta_Selecionada As S9_Classe_Dados.Funcionarios_Pastas_Mensagens =
@@ -797,7 +797,7 @@ Public Class TelaProcessosAcoplavel
 
 
         Select Case S9_Funcoes.Funcoes.Menus.Retorna_Menu_Clicado(CType(e.OriginalSource,
-                                                          IdealSoftMenuItem))
+                                                          JaltaRioMenuItem))
 
             Case "CONFIGURAR_TELA"
 
@@ -937,8 +937,8 @@ Public Class TelaProcessosAcoplavel
         Dim Item_Selecionado As ListBoxItem =
             CType(ListBox_Mensagens.ItemContainerGenerator.ContainerFromIndex(ListBox_Mensagens.SelectedIndex), ListBoxItem)
 
-        Dim Menu_Item_Marcar As IdealSoftMenuItem =
-            CType(Item_Selecionado.Template.FindName("TextBlock_Marcar", Item_Selecionado), IdealSoftMenuItem)
+        Dim Menu_Item_Marcar As JaltaRioMenuItem =
+            CType(Item_Selecionado.Template.FindName("TextBlock_Marcar", Item_Selecionado), JaltaRioMenuItem)
 
         If Menu_Item_Marcar Is Nothing Then Exit Sub
 

@@ -5,12 +5,12 @@ Imports S9_Funcoes
 Imports S9_Classes
 Imports S9_Ambiente
 Imports S9_Ambiente.Ambiente
-Imports IdealSoft_Classe_Dados
+Imports JaltaRio_Classe_Dados
 Imports S9_Classe_Dados
 Imports S9_Utilitarios_Dados
 Imports System.Data.Entity
-Imports IdealSoftControls
-Imports IdealSoft_Funcoes.Arvore_Visual
+Imports JaltaRioControls
+Imports JaltaRio_Funcoes.Arvore_Visual
 
 Public Class Tela_Agenda
     Implements ITela_Edicao_Local
@@ -288,7 +288,7 @@ Public Class Tela_Agenda
     Private Sub TextBox_Contato_GotFocus(sender As Object, e As RoutedEventArgs)
 
 
-        Dim Item As IdealSoftControls.IdealSoftListBoxItem
+        Dim Item As JaltaRioControls.JaltaRioListBoxItem
         Dim i As Integer = 0
 
         ' Walks up from the focused text box to its list item. Focusing any field inside a contact
@@ -801,12 +801,12 @@ Public Class Tela_Agenda
                                                          DChecker.Start()
                                                          B_Novo_Click()
 
-                                                     Catch Ex As IdealSoft_Classe_Dados.Excecoes.Falha_Insercao
+                                                     Catch Ex As JaltaRio_Classe_Dados.Excecoes.Falha_Insercao
 
                                                          Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", Ex.Message, , , , ,
                                                                         Tamanhos_Dialogo_Modal.Pequeno, , B_Voltar)
 
-                                                     Catch Ex As IdealSoft_Classe_Dados.Excecoes.Falha_Exclusao
+                                                     Catch Ex As JaltaRio_Classe_Dados.Excecoes.Falha_Exclusao
 
                                                          Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", Ex.Mensagem_Geral, , , , ,
                                                                         Tamanhos_Dialogo_Modal.Pequeno, , B_Apagar)

@@ -1,6 +1,6 @@
 Imports S9_Classes
 Imports S9_Funcoes
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 
 Partial Public Class Tela_Busca_Cobranca_Pendencias
     Inherits System.Windows.Controls.UserControl

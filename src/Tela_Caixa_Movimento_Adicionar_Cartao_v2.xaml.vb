@@ -50,7 +50,7 @@ Public Class Tela_Caixa_Movimento_Adicionar_Cartao_v2
                 Throw New InvalidOperationException("Tipo de Cartão inválido. Erro interno.")
         End Select
         ' One-way: the total follows the controller, and the screen never writes it back.
-        Valor_Total.SetBinding(IdealSoftControls.IdealSoftTextBlockNumerico.ValorProperty,
+        Valor_Total.SetBinding(JaltaRioControls.JaltaRioTextBlockNumerico.ValorProperty,
                                       New Binding("Total_Formas_Contas") With {
                                            .Source = Controlador_Cartoes,
                                            .Mode = BindingMode.OneWay
@@ -90,7 +90,7 @@ Public Class Tela_Caixa_Movimento_Adicionar_Cartao_v2
     Private Sub B_Ajuda_Adicionar_Cartao_MouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles B_Ajuda_Adicionar_Cartao.MouseUp
         ' A new popup is made only when none exists or the last one was closed, so repeated clicks
         ' don't stack copies.
-        If _Ajuda_Cartao Is Nothing OrElse _Ajuda_Cartao.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Fechada Then
+        If _Ajuda_Cartao Is Nothing OrElse _Ajuda_Cartao.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechada Then
             _Ajuda_Cartao = New Ajuda_Adicionar_Cartao
             _Ajuda_Cartao.Mostrar(Me, B_Ajuda_Adicionar_Cartao, Nothing)
         End If

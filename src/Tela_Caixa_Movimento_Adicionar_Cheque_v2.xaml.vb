@@ -10,7 +10,7 @@ Public Class Tela_Caixa_Movimento_Adicionar_Cheque_v2
 
     Public Sub New(ByVal Controlador_Cheques As S9_Classes.Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2,
                    ByVal Container_Raiz As Grid, ByVal Container_Desabilitar As Grid,
-                   Optional ByVal Cheque_Pre As Boolean = False, Optional ByVal Menu_Pai As IdealSoftControls.IdealSoftMenu_Principal = Nothing)
+                   Optional ByVal Cheque_Pre As Boolean = False, Optional ByVal Menu_Pai As JaltaRioControls.JaltaRioMenu_Principal = Nothing)
         InitializeComponent()
 
         ' Title Change
@@ -40,7 +40,7 @@ Public Class Tela_Caixa_Movimento_Adicionar_Cheque_v2
         _UC_Cheques.Label_Banco.Pinavel = True
 
 
-        Valor_Total.SetBinding(IdealSoftControls.IdealSoftTextBlockNumerico.ValorProperty,
+        Valor_Total.SetBinding(JaltaRioControls.JaltaRioTextBlockNumerico.ValorProperty,
                                       New Binding("Total_Formas_Contas") With {
                                            .Source = Controlador_Cheques,
                                            .Mode = BindingMode.OneWay

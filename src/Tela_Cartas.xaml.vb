@@ -3,6 +3,6 @@ Imports S9_Funcoes
 Imports S9_Classe_Dados
 Partial Public Class BuscaCobrancaAgrupada
 #Region "Variáveis"
-    Inherits IdealSoftControls.IdealSoftTela_Acoplavel
+    Inherits JaltaRioControls.JaltaRioTela_Acoplavel
 #End Region
 End Class

@@ -2,8 +2,8 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Controls.Primitives
 Imports System.Windows.Input
-Imports IdealSoftControls
-Imports IdealSoft_Funcoes.Arvore_Visual
+Imports JaltaRioControls
+Imports JaltaRio_Funcoes.Arvore_Visual
 Imports S9_Classe_Dados
 
 ''' <summary>

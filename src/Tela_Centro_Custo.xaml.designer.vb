@@ -27,7 +27,7 @@ Partial Public Class CostCenterScreen
     
     #ExternalSource("..\..\..\..\..\Cadastros\Financeiro\Centro Custo\Tela_Centro_Custo.xaml",14)
     <System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1823:AvoidUnusedPrivateFields")>  _
-    Friend WithEvents Botoes_Controle_Tela As IdealSoftControls.IdealSoftCabecalho
+    Friend WithEvents Botoes_Controle_Tela As JaltaRioControls.JaltaRioCabecalho
     
     #End ExternalSource
     
@@ -83,28 +83,28 @@ Partial Public Class CostCenterScreen
     
     #ExternalSource("..\..\..\..\..\Cadastros\Financeiro\Centro Custo\Tela_Centro_Custo.xaml",55)
     <System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1823:AvoidUnusedPrivateFields")>  _
-    Friend WithEvents Busca_Lateral As IdealSoftControls.IdealSoftBuscaLateral
+    Friend WithEvents Busca_Lateral As JaltaRioControls.JaltaRioBuscaLateral
     
     #End ExternalSource
     
     
     #ExternalSource("..\..\..\..\..\Cadastros\Financeiro\Centro Custo\Tela_Centro_Custo.xaml",59)
     <System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1823:AvoidUnusedPrivateFields")>  _
-    Friend WithEvents Codigo As IdealSoftControls.IdealSoftTextBox
+    Friend WithEvents Codigo As JaltaRioControls.JaltaRioTextBox
     
     #End ExternalSource
     
     
     #ExternalSource("..\..\..\..\..\Cadastros\Financeiro\Centro Custo\Tela_Centro_Custo.xaml",60)
     <System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1823:AvoidUnusedPrivateFields")>  _
-    Friend WithEvents Nome As IdealSoftControls.IdealSoftTextBox
+    Friend WithEvents Nome As JaltaRioControls.JaltaRioTextBox
     
     #End ExternalSource
     
     
     #ExternalSource("..\..\..\..\..\Cadastros\Financeiro\Centro Custo\Tela_Centro_Custo.xaml",63)
     <System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1823:AvoidUnusedPrivateFields")>  _
-    Friend WithEvents Inativo As IdealSoftControls.IdealSoftCheckBox
+    Friend WithEvents Inativo As JaltaRioControls.JaltaRioCheckBox
     
     #End ExternalSource
     
@@ -118,21 +118,21 @@ Partial Public Class CostCenterScreen
     
     #ExternalSource("..\..\..\..\..\Cadastros\Financeiro\Centro Custo\Tela_Centro_Custo.xaml",73)
     <System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1823:AvoidUnusedPrivateFields")>  _
-    Friend WithEvents Lista_Divisao_Custos_Departamento As IdealSoftControls.IdealSoftDataGrid
+    Friend WithEvents Lista_Divisao_Custos_Departamento As JaltaRioControls.JaltaRioDataGrid
     
     #End ExternalSource
     
     
     #ExternalSource("..\..\..\..\..\Cadastros\Financeiro\Centro Custo\Tela_Centro_Custo.xaml",84)
     <System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1823:AvoidUnusedPrivateFields")>  _
-    Friend WithEvents B_Adicionar_Divisao As IdealSoftControls.IdealSoftButton
+    Friend WithEvents B_Adicionar_Divisao As JaltaRioControls.JaltaRioButton
     
     #End ExternalSource
     
     
     #ExternalSource("..\..\..\..\..\Cadastros\Financeiro\Centro Custo\Tela_Centro_Custo.xaml",85)
     <System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1823:AvoidUnusedPrivateFields")>  _
-    Friend WithEvents B_Apagar_Divisao As IdealSoftControls.IdealSoftButton
+    Friend WithEvents B_Apagar_Divisao As JaltaRioControls.JaltaRioButton
     
     #End ExternalSource
     
@@ -146,35 +146,35 @@ Partial Public Class CostCenterScreen
     
     #ExternalSource("..\..\..\..\..\Cadastros\Financeiro\Centro Custo\Tela_Centro_Custo.xaml",89)
     <System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1823:AvoidUnusedPrivateFields")>  _
-    Friend WithEvents B_Gravar As IdealSoftControls.IdealSoftButton_Gravar
+    Friend WithEvents B_Gravar As JaltaRioControls.JaltaRioButton_Gravar
     
     #End ExternalSource
     
     
     #ExternalSource("..\..\..\..\..\Cadastros\Financeiro\Centro Custo\Tela_Centro_Custo.xaml",90)
     <System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1823:AvoidUnusedPrivateFields")>  _
-    Friend WithEvents B_Novo As IdealSoftControls.IdealSoftButton
+    Friend WithEvents B_Novo As JaltaRioControls.JaltaRioButton
     
     #End ExternalSource
     
     
     #ExternalSource("..\..\..\..\..\Cadastros\Financeiro\Centro Custo\Tela_Centro_Custo.xaml",91)
     <System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1823:AvoidUnusedPrivateFields")>  _
-    Friend WithEvents B_Voltar As IdealSoftControls.IdealSoftButton
+    Friend WithEvents B_Voltar As JaltaRioControls.JaltaRioButton
     
     #End ExternalSource
     
     
     #ExternalSource("..\..\..\..\..\Cadastros\Financeiro\Centro Custo\Tela_Centro_Custo.xaml",92)
     <System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1823:AvoidUnusedPrivateFields")>  _
-    Friend WithEvents B_Voltar2 As IdealSoftControls.IdealSoftButton
+    Friend WithEvents B_Voltar2 As JaltaRioControls.JaltaRioButton
     
     #End ExternalSource
     
     
     #ExternalSource("..\..\..\..\..\Cadastros\Financeiro\Centro Custo\Tela_Centro_Custo.xaml",93)
     <System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1823:AvoidUnusedPrivateFields")>  _
-    Friend WithEvents B_Apagar As IdealSoftControls.IdealSoftButton
+    Friend WithEvents B_Apagar As JaltaRioControls.JaltaRioButton
     
     #End ExternalSource
     
@@ -218,7 +218,7 @@ Partial Public Class CostCenterScreen
             Return
         End If
         If (connectionId = 4) Then
-            Me.Botoes_Controle_Tela = CType(target,IdealSoftControls.IdealSoftCabecalho)
+            Me.Botoes_Controle_Tela = CType(target,JaltaRioControls.JaltaRioCabecalho)
             Return
         End If
         If (connectionId = 5) Then
@@ -250,19 +250,19 @@ Partial Public Class CostCenterScreen
             Return
         End If
         If (connectionId = 12) Then
-            Me.Busca_Lateral = CType(target,IdealSoftControls.IdealSoftBuscaLateral)
+            Me.Busca_Lateral = CType(target,JaltaRioControls.JaltaRioBuscaLateral)
             Return
         End If
         If (connectionId = 13) Then
-            Me.Codigo = CType(target,IdealSoftControls.IdealSoftTextBox)
+            Me.Codigo = CType(target,JaltaRioControls.JaltaRioTextBox)
             Return
         End If
         If (connectionId = 14) Then
-            Me.Nome = CType(target,IdealSoftControls.IdealSoftTextBox)
+            Me.Nome = CType(target,JaltaRioControls.JaltaRioTextBox)
             Return
         End If
         If (connectionId = 15) Then
-            Me.Inativo = CType(target,IdealSoftControls.IdealSoftCheckBox)
+            Me.Inativo = CType(target,JaltaRioControls.JaltaRioCheckBox)
             Return
         End If
         If (connectionId = 16) Then
@@ -270,15 +270,15 @@ Partial Public Class CostCenterScreen
             Return
         End If
         If (connectionId = 17) Then
-            Me.Lista_Divisao_Custos_Departamento = CType(target,IdealSoftControls.IdealSoftDataGrid)
+            Me.Lista_Divisao_Custos_Departamento = CType(target,JaltaRioControls.JaltaRioDataGrid)
             Return
         End If
         If (connectionId = 18) Then
-            Me.B_Adicionar_Divisao = CType(target,IdealSoftControls.IdealSoftButton)
+            Me.B_Adicionar_Divisao = CType(target,JaltaRioControls.JaltaRioButton)
             Return
         End If
         If (connectionId = 19) Then
-            Me.B_Apagar_Divisao = CType(target,IdealSoftControls.IdealSoftButton)
+            Me.B_Apagar_Divisao = CType(target,JaltaRioControls.JaltaRioButton)
             Return
         End If
         If (connectionId = 20) Then
@@ -286,23 +286,23 @@ Partial Public Class CostCenterScreen
             Return
         End If
         If (connectionId = 21) Then
-            Me.B_Gravar = CType(target,IdealSoftControls.IdealSoftButton_Gravar)
+            Me.B_Gravar = CType(target,JaltaRioControls.JaltaRioButton_Gravar)
             Return
         End If
         If (connectionId = 22) Then
-            Me.B_Novo = CType(target,IdealSoftControls.IdealSoftButton)
+            Me.B_Novo = CType(target,JaltaRioControls.JaltaRioButton)
             Return
         End If
         If (connectionId = 23) Then
-            Me.B_Voltar = CType(target,IdealSoftControls.IdealSoftButton)
+            Me.B_Voltar = CType(target,JaltaRioControls.JaltaRioButton)
             Return
         End If
         If (connectionId = 24) Then
-            Me.B_Voltar2 = CType(target,IdealSoftControls.IdealSoftButton)
+            Me.B_Voltar2 = CType(target,JaltaRioControls.JaltaRioButton)
             Return
         End If
         If (connectionId = 25) Then
-            Me.B_Apagar = CType(target,IdealSoftControls.IdealSoftButton)
+            Me.B_Apagar = CType(target,JaltaRioControls.JaltaRioButton)
             Return
         End If
         Me._contentLoaded = true

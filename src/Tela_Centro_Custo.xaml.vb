@@ -3,8 +3,8 @@ Imports System.Windows.Controls
 Imports System.Windows.Input
 Imports System.Windows.Media.Animation
 Imports System.ComponentModel
-Imports IdealSoftControls
-Imports IdealSoft_Classe_Dados
+Imports JaltaRioControls
+Imports JaltaRio_Classe_Dados
 Imports S9_Ambiente
 Imports S9_Ambiente.Ambiente
 Imports S9_Classe_Dados
@@ -17,7 +17,7 @@ Imports S9_Funcoes.Animacoes
 Imports S9_Funcoes.Mascaras
 Imports S9_Funcoes.Seguranca.Classe_Segurancas
 Imports S9_Utilitarios_Dados.Funcoes_Util_Dados
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 Imports S9_Utilitarios_Dados
 Imports System.Data.Entity
 Imports S9_DirtyChecker
@@ -212,7 +212,7 @@ Public Class CostCenterScreen
         ' Every key starts as handled. Only the Case Else below releases unlisted keys, and any
         ' key pressed with Alt held stays handled whether or not it is P.
         e.Handled = True
-        If IdealSoft_Funcoes.Teclado.IsKeyDown(Keyboard.PrimaryDevice, Teclado.Teclas_Sistema.ALT) = True Then
+        If JaltaRio_Funcoes.Teclado.IsKeyDown(Keyboard.PrimaryDevice, Teclado.Teclas_Sistema.ALT) = True Then
             Select Case e.Key
                 Case Key.P
                     If Codigo.IsEnabled AndAlso String.IsNullOrWhiteSpace(Codigo.Text) Then
@@ -459,7 +459,7 @@ Public Class CostCenterScreen
         Me._Tela_Busca.Remove_Tela()
     End Sub
 
-    Private Sub Botoes_Controle_Tela_Antes_Fechar(ByVal sender As Object, ByVal e As IdealSoftControls.ControleTelaEventArgs) Handles Botoes_Controle_Tela.Antes_Fechar
+    Private Sub Botoes_Controle_Tela_Antes_Fechar(ByVal sender As Object, ByVal e As JaltaRioControls.ControleTelaEventArgs) Handles Botoes_Controle_Tela.Antes_Fechar
         e.Cancelar = Not Me._DChecker.Confirma_Cancelar_Alteracoes(B_Gravar)
         If e.Cancelar = False Then
             ' When used as an external register, closing is cancelled here and left to the owner
@@ -490,7 +490,7 @@ Public Class CostCenterScreen
     ''' The checker is paused once the user agrees to move, so loading the next record does not mark
     ''' the screen dirty.
     ''' </summary>
-    Private Sub Busca_Lateral_Preparando_Para_Mover(sender As Object, ByRef e As IdealSoftControls.Preparando_Para_MoverEventArgs) Handles Busca_Lateral.Preparando_Para_Mover
+    Private Sub Busca_Lateral_Preparando_Para_Mover(sender As Object, ByRef e As JaltaRioControls.Preparando_Para_MoverEventArgs) Handles Busca_Lateral.Preparando_Para_Mover
         If Busca_Lateral.IsEnabled = False OrElse _Editando Then
             e.Cancelar_Mover = True
             Exit Sub
@@ -527,7 +527,7 @@ Public Class CostCenterScreen
     ''' Saving runs permission, logging and focus rules in a fixed order. A pending _Carregando flag
     ''' rejects exactly one save attempt and then clears itself.
     ''' </summary>
-    Private Sub B_Gravar_Valida_Gravacao(sender As Object, e As IdealSoftControls.Valida_GravacaoEventArgs) Handles B_Gravar.Valida_Gravacao
+    Private Sub B_Gravar_Valida_Gravacao(sender As Object, e As JaltaRioControls.Valida_GravacaoEventArgs) Handles B_Gravar.Valida_Gravacao
         If Me._Carregando Then
             e.Ocorreu_Erro = True
             Me._Carregando = False
@@ -674,7 +674,7 @@ Public Class CostCenterScreen
                            Botao_Foco:=Botao_Foco)
 
 
-        Catch ex As IdealSoft_Classe_Dados.Excecoes.Chave_Duplicada
+        Catch ex As JaltaRio_Classe_Dados.Excecoes.Chave_Duplicada
 
             e.Ocorreu_Erro = True
             Me.Codigo.Mensagem_Erro = ex.Frase_Geral_Codigo
@@ -756,14 +756,14 @@ Public Class CostCenterScreen
 
                                                       Me.B_Novo_Click()
 
-                                                  Catch ex As IdealSoft_Classe_Dados.Excecoes.Falha_Insercao
+                                                  Catch ex As JaltaRio_Classe_Dados.Excecoes.Falha_Insercao
                                                       S9_Funcoes.Dialogo.Exibir(Tela_Raiz,
                                                             Tela_Em_Si,
                                                             "Atenção",
                                                             ex.Message,
                                                             Botao_Foco:=B_Voltar)
 
-                                                  Catch ex As IdealSoft_Classe_Dados.Excecoes.Falha_Exclusao
+                                                  Catch ex As JaltaRio_Classe_Dados.Excecoes.Falha_Exclusao
                                                       S9_Funcoes.Dialogo.Exibir(Tela_Raiz,
                                                             Tela_Em_Si,
                                                             "Atenção",

@@ -1,5 +1,5 @@
 Imports S9_Funcoes
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports S9_Classe_Dados
 Imports S9_Classes
 Imports System.Linq.Expressions

@@ -8,7 +8,7 @@ Imports System.Data.Linq
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports IdealSoftControls
+Imports JaltaRioControls
 Partial Public Class Tela_Conta_Caderno_Lancamento_Buscas
 
 #Region "Variáveis"

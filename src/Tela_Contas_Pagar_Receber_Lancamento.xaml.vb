@@ -1,8 +1,8 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports IdealSoft_Classe_Dados
-Imports IdealSoftControls
+Imports JaltaRio_Classe_Dados
+Imports JaltaRioControls
 Imports Microsoft.Win32
 Imports S9_Ambiente
 Imports S9_Ambiente.Ambiente
@@ -21,7 +21,7 @@ Imports S9_Recursos
 Imports S9_Utilitarios_Dados
 
 Partial Public Class AccountEntryScreen
-    Inherits IdealSoftTela_Acoplavel
+    Inherits JaltaRioTela_Acoplavel
 
     Private Sub B_Apagar_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles B_Apagar.Click
 
@@ -55,7 +55,7 @@ Partial Public Class AccountEntryScreen
             ' Contains is True when the row's status is not Cancelado, Devolvido or
             ' Vencido_Cancelado_Devolvido. That means the account is settled, so the stronger
             ' warning is prepended.
-            Dim Contains As Boolean = Not Situacao.Contains(IdealSoft_Funcoes.Ex_Enumeradores.Ler_Item(Of Enumerador.Financeiro.Situacao_Conta, String)(Controlador.Linha.Situacao, False))
+            Dim Contains As Boolean = Not Situacao.Contains(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Item(Of Enumerador.Financeiro.Situacao_Conta, String)(Controlador.Linha.Situacao, False))
             If Contains Then
                 Frase = $"Essa conta está efetivada e poderá causar problemas em caixas e relatórios.{vbCrLf}{vbCrLf}{Frase}"
             End If
@@ -130,7 +130,7 @@ Partial Public Class AccountEntryScreen
             ' The search runs again so the grid reflects the new status of the reversed entries.
             B_Buscar_Click()
 
-        Catch ex As Excecoes.Classe_Dados_IdealSoft_LINQ.Linha_Nao_Encontrada
+        Catch ex As Excecoes.Classe_Dados_JaltaRio_LINQ.Linha_Nao_Encontrada
             ' A missing row is reported the same way as having no selection.
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", "Selecione uma conta para desefetivar.", Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.PEQUENO, Nothing, Exibir_Como, Nothing, "", TextAlignment.Center, False, True, False)
         Catch ex As Excecoes.Validacao.Campo_Incorreto

@@ -8,7 +8,7 @@ Imports S9_Funcoes
 Imports S9_Utilitarios_Dados
 
 Imports S9_Ambiente
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 Imports S9_Funcoes.Funcoes
 
 Partial Public Class AccountsSearchScreen
@@ -328,7 +328,7 @@ Partial Public Class AccountsSearchScreen
     ''' <summary>
     ''' Realiza a Pesquisa de Caixa Selecionado para ao Clicar na Lupa
     ''' </summary>    
-    Private Sub Caixa_Busca_Clicou_Lupa(ByVal sender As System.Object, ByVal e As IdealSoftControls.Clicou_LupaEventArgs) Handles Caixa_Busca.Clicou_Lupa
+    Private Sub Caixa_Busca_Clicou_Lupa(ByVal sender As System.Object, ByVal e As JaltaRioControls.Clicou_LupaEventArgs) Handles Caixa_Busca.Clicou_Lupa
 
         ' CInt is applied to any non-empty branch text, so the field must hold a number here.
         ' Empty text sets the key to 0.

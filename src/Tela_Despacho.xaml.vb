@@ -8,10 +8,10 @@ Imports S9_Ambiente.Enumerador
 Imports S9_Classe_Dados
 Imports S9_Classes
 Imports S9_Funcoes
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 
 Public Class DispatchScreen
-    Inherits IdealSoftControls.IdealSoftTela_Acoplavel
+    Inherits JaltaRioControls.JaltaRioTela_Acoplavel
     Implements INotifyPropertyChanged
 
     Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
@@ -252,7 +252,7 @@ Public Class DispatchScreen
     ''' <summary>
     ''' The handler is marshalled onto the UI thread before it touches the spinner and focus.
     ''' </summary>
-    Private Sub Controlador_Pesquisa_Concluida(sender As Object, e As IdealSoft_Classe_Dados.Pesquisa_ConcluidaEventArgs) Handles _Controlador.Pesquisa_Concluida
+    Private Sub Controlador_Pesquisa_Concluida(sender As Object, e As JaltaRio_Classe_Dados.Pesquisa_ConcluidaEventArgs) Handles _Controlador.Pesquisa_Concluida
 
         Me.Dispatcher.BeginInvoke(Sub()
 

@@ -17,63 +17,63 @@ Partial Public Class Tela_Digita_Grade
     
     Friend WithEvents Cab_Nome As Global.System.Windows.Controls.TextBlock
     
-    Friend WithEvents Buscar_Produto_Grade As Global.IdealSoftControls.IdealSoftTextBox
+    Friend WithEvents Buscar_Produto_Grade As Global.JaltaRioControls.JaltaRioTextBox
     
-    Friend WithEvents Buscar_Produto_Grade_Nome As Global.IdealSoftControls.IdealSoftTextBox
+    Friend WithEvents Buscar_Produto_Grade_Nome As Global.JaltaRioControls.JaltaRioTextBox
     
-    Friend WithEvents Buscar_Cor As Global.IdealSoftControls.IdealSoftTextBox
+    Friend WithEvents Buscar_Cor As Global.JaltaRioControls.JaltaRioTextBox
     
-    Friend WithEvents Buscar_Cor_Nome As Global.IdealSoftControls.IdealSoftTextBox
+    Friend WithEvents Buscar_Cor_Nome As Global.JaltaRioControls.JaltaRioTextBox
     
     Friend WithEvents Grid_Foto As Global.System.Windows.Controls.Grid
     
-    Friend WithEvents Lista_Combinacao As Global.IdealSoftControls.IdealSoftListBox
+    Friend WithEvents Lista_Combinacao As Global.JaltaRioControls.JaltaRioListBox
     
     Friend WithEvents Barra_Preco As Global.System.Windows.Controls.Border
     
-    Friend WithEvents Etiqueta As Global.IdealSoftControls.IdealSoftTextBox
+    Friend WithEvents Etiqueta As Global.JaltaRioControls.JaltaRioTextBox
     
-    Friend WithEvents Preco_Campo As Global.IdealSoftControls.IdealSoftTextBoxNumerico
+    Friend WithEvents Preco_Campo As Global.JaltaRioControls.JaltaRioTextBoxNumerico
     
     Friend WithEvents Label_Desc As Global.System.Windows.Controls.TextBlock
     
-    Friend WithEvents Desc_Campo As Global.IdealSoftControls.IdealSoftTextBoxNumerico
+    Friend WithEvents Desc_Campo As Global.JaltaRioControls.JaltaRioTextBoxNumerico
     
-    Friend WithEvents ICMS_Campo As Global.IdealSoftControls.IdealSoftTextBoxNumerico
+    Friend WithEvents ICMS_Campo As Global.JaltaRioControls.JaltaRioTextBoxNumerico
     
-    Friend WithEvents IPI_Campo As Global.IdealSoftControls.IdealSoftTextBoxNumerico
+    Friend WithEvents IPI_Campo As Global.JaltaRioControls.JaltaRioTextBoxNumerico
     
-    Friend WithEvents B_Ok As Global.IdealSoftControls.IdealSoftButton
+    Friend WithEvents B_Ok As Global.JaltaRioControls.JaltaRioButton
     
-    Friend WithEvents Grid_Produtos_Grade As Global.IdealSoftControls.IdealSoftDataGrid
+    Friend WithEvents Grid_Produtos_Grade As Global.JaltaRioControls.JaltaRioDataGrid
     
-    Friend WithEvents Coluna_Unidade_Venda As Global.IdealSoftControls.IdealSoftDataGridColuna_Template
+    Friend WithEvents Coluna_Unidade_Venda As Global.JaltaRioControls.JaltaRioDataGridColuna_Template
     
-    Friend WithEvents Coluna_Tamanho As Global.IdealSoftControls.IdealSoftDataGridColuna_Template
+    Friend WithEvents Coluna_Tamanho As Global.JaltaRioControls.JaltaRioDataGridColuna_Template
     
-    Friend WithEvents Coluna_Cor As Global.IdealSoftControls.IdealSoftDataGridColuna_Template
+    Friend WithEvents Coluna_Cor As Global.JaltaRioControls.JaltaRioDataGridColuna_Template
     
-    Friend WithEvents Coluna_Adicional1 As Global.IdealSoftControls.IdealSoftDataGridColuna_Texto
+    Friend WithEvents Coluna_Adicional1 As Global.JaltaRioControls.JaltaRioDataGridColuna_Texto
     
-    Friend WithEvents Coluna_Adicional2 As Global.IdealSoftControls.IdealSoftDataGridColuna_Texto
+    Friend WithEvents Coluna_Adicional2 As Global.JaltaRioControls.JaltaRioDataGridColuna_Texto
     
-    Friend WithEvents Coluna_Adicional3 As Global.IdealSoftControls.IdealSoftDataGridColuna_Texto
+    Friend WithEvents Coluna_Adicional3 As Global.JaltaRioControls.JaltaRioDataGridColuna_Texto
     
-    Friend WithEvents Coluna_Adicional4 As Global.IdealSoftControls.IdealSoftDataGridColuna_Texto
+    Friend WithEvents Coluna_Adicional4 As Global.JaltaRioControls.JaltaRioDataGridColuna_Texto
     
-    Friend WithEvents Coluna_Adicional5 As Global.IdealSoftControls.IdealSoftDataGridColuna_Texto
+    Friend WithEvents Coluna_Adicional5 As Global.JaltaRioControls.JaltaRioDataGridColuna_Texto
     
-    Friend WithEvents Coluna_Adicional6 As Global.IdealSoftControls.IdealSoftDataGridColuna_Texto
+    Friend WithEvents Coluna_Adicional6 As Global.JaltaRioControls.JaltaRioDataGridColuna_Texto
     
-    Friend WithEvents PART_Remover As Global.IdealSoftControls.IdealSoftButton
+    Friend WithEvents PART_Remover As Global.JaltaRioControls.JaltaRioButton
     
-    Friend WithEvents Part_Remover_Todos As Global.IdealSoftControls.IdealSoftButton
+    Friend WithEvents Part_Remover_Todos As Global.JaltaRioControls.JaltaRioButton
     
-    Friend WithEvents B_Retorna_Grade As Global.IdealSoftControls.IdealSoftButton
+    Friend WithEvents B_Retorna_Grade As Global.JaltaRioControls.JaltaRioButton
     
-    Friend WithEvents B_Recomecar As Global.IdealSoftControls.IdealSoftButton
+    Friend WithEvents B_Recomecar As Global.JaltaRioControls.JaltaRioButton
     
-    Friend WithEvents B_Cancelar As Global.IdealSoftControls.IdealSoftButton
+    Friend WithEvents B_Cancelar As Global.JaltaRioControls.JaltaRioButton
     
     Private _contentLoaded As Boolean
     
@@ -119,19 +119,19 @@ Partial Public Class Tela_Digita_Grade
             Return
         End If
         If (connectionId = 7) Then
-            Me.Buscar_Produto_Grade = CType(target,Global.IdealSoftControls.IdealSoftTextBox)
+            Me.Buscar_Produto_Grade = CType(target,Global.JaltaRioControls.JaltaRioTextBox)
             Return
         End If
         If (connectionId = 8) Then
-            Me.Buscar_Produto_Grade_Nome = CType(target,Global.IdealSoftControls.IdealSoftTextBox)
+            Me.Buscar_Produto_Grade_Nome = CType(target,Global.JaltaRioControls.JaltaRioTextBox)
             Return
         End If
         If (connectionId = 9) Then
-            Me.Buscar_Cor = CType(target,Global.IdealSoftControls.IdealSoftTextBox)
+            Me.Buscar_Cor = CType(target,Global.JaltaRioControls.JaltaRioTextBox)
             Return
         End If
         If (connectionId = 10) Then
-            Me.Buscar_Cor_Nome = CType(target,Global.IdealSoftControls.IdealSoftTextBox)
+            Me.Buscar_Cor_Nome = CType(target,Global.JaltaRioControls.JaltaRioTextBox)
             Return
         End If
         If (connectionId = 11) Then
@@ -139,7 +139,7 @@ Partial Public Class Tela_Digita_Grade
             Return
         End If
         If (connectionId = 12) Then
-            Me.Lista_Combinacao = CType(target,Global.IdealSoftControls.IdealSoftListBox)
+            Me.Lista_Combinacao = CType(target,Global.JaltaRioControls.JaltaRioListBox)
             Return
         End If
         If (connectionId = 13) Then
@@ -147,11 +147,11 @@ Partial Public Class Tela_Digita_Grade
             Return
         End If
         If (connectionId = 14) Then
-            Me.Etiqueta = CType(target,Global.IdealSoftControls.IdealSoftTextBox)
+            Me.Etiqueta = CType(target,Global.JaltaRioControls.JaltaRioTextBox)
             Return
         End If
         If (connectionId = 15) Then
-            Me.Preco_Campo = CType(target,Global.IdealSoftControls.IdealSoftTextBoxNumerico)
+            Me.Preco_Campo = CType(target,Global.JaltaRioControls.JaltaRioTextBoxNumerico)
             Return
         End If
         If (connectionId = 16) Then
@@ -159,79 +159,79 @@ Partial Public Class Tela_Digita_Grade
             Return
         End If
         If (connectionId = 17) Then
-            Me.Desc_Campo = CType(target,Global.IdealSoftControls.IdealSoftTextBoxNumerico)
+            Me.Desc_Campo = CType(target,Global.JaltaRioControls.JaltaRioTextBoxNumerico)
             Return
         End If
         If (connectionId = 18) Then
-            Me.ICMS_Campo = CType(target,Global.IdealSoftControls.IdealSoftTextBoxNumerico)
+            Me.ICMS_Campo = CType(target,Global.JaltaRioControls.JaltaRioTextBoxNumerico)
             Return
         End If
         If (connectionId = 19) Then
-            Me.IPI_Campo = CType(target,Global.IdealSoftControls.IdealSoftTextBoxNumerico)
+            Me.IPI_Campo = CType(target,Global.JaltaRioControls.JaltaRioTextBoxNumerico)
             Return
         End If
         If (connectionId = 20) Then
-            Me.B_Ok = CType(target,Global.IdealSoftControls.IdealSoftButton)
+            Me.B_Ok = CType(target,Global.JaltaRioControls.JaltaRioButton)
             Return
         End If
         If (connectionId = 21) Then
-            Me.Grid_Produtos_Grade = CType(target,Global.IdealSoftControls.IdealSoftDataGrid)
+            Me.Grid_Produtos_Grade = CType(target,Global.JaltaRioControls.JaltaRioDataGrid)
             Return
         End If
         If (connectionId = 22) Then
-            Me.Coluna_Unidade_Venda = CType(target,Global.IdealSoftControls.IdealSoftDataGridColuna_Template)
+            Me.Coluna_Unidade_Venda = CType(target,Global.JaltaRioControls.JaltaRioDataGridColuna_Template)
             Return
         End If
         If (connectionId = 23) Then
-            Me.Coluna_Tamanho = CType(target,Global.IdealSoftControls.IdealSoftDataGridColuna_Template)
+            Me.Coluna_Tamanho = CType(target,Global.JaltaRioControls.JaltaRioDataGridColuna_Template)
             Return
         End If
         If (connectionId = 24) Then
-            Me.Coluna_Cor = CType(target,Global.IdealSoftControls.IdealSoftDataGridColuna_Template)
+            Me.Coluna_Cor = CType(target,Global.JaltaRioControls.JaltaRioDataGridColuna_Template)
             Return
         End If
         If (connectionId = 25) Then
-            Me.Coluna_Adicional1 = CType(target,Global.IdealSoftControls.IdealSoftDataGridColuna_Texto)
+            Me.Coluna_Adicional1 = CType(target,Global.JaltaRioControls.JaltaRioDataGridColuna_Texto)
             Return
         End If
         If (connectionId = 26) Then
-            Me.Coluna_Adicional2 = CType(target,Global.IdealSoftControls.IdealSoftDataGridColuna_Texto)
+            Me.Coluna_Adicional2 = CType(target,Global.JaltaRioControls.JaltaRioDataGridColuna_Texto)
             Return
         End If
         If (connectionId = 27) Then
-            Me.Coluna_Adicional3 = CType(target,Global.IdealSoftControls.IdealSoftDataGridColuna_Texto)
+            Me.Coluna_Adicional3 = CType(target,Global.JaltaRioControls.JaltaRioDataGridColuna_Texto)
             Return
         End If
         If (connectionId = 28) Then
-            Me.Coluna_Adicional4 = CType(target,Global.IdealSoftControls.IdealSoftDataGridColuna_Texto)
+            Me.Coluna_Adicional4 = CType(target,Global.JaltaRioControls.JaltaRioDataGridColuna_Texto)
             Return
         End If
         If (connectionId = 29) Then
-            Me.Coluna_Adicional5 = CType(target,Global.IdealSoftControls.IdealSoftDataGridColuna_Texto)
+            Me.Coluna_Adicional5 = CType(target,Global.JaltaRioControls.JaltaRioDataGridColuna_Texto)
             Return
         End If
         If (connectionId = 30) Then
-            Me.Coluna_Adicional6 = CType(target,Global.IdealSoftControls.IdealSoftDataGridColuna_Texto)
+            Me.Coluna_Adicional6 = CType(target,Global.JaltaRioControls.JaltaRioDataGridColuna_Texto)
             Return
         End If
         If (connectionId = 31) Then
-            Me.PART_Remover = CType(target,Global.IdealSoftControls.IdealSoftButton)
+            Me.PART_Remover = CType(target,Global.JaltaRioControls.JaltaRioButton)
             Return
         End If
         If (connectionId = 32) Then
-            Me.Part_Remover_Todos = CType(target,Global.IdealSoftControls.IdealSoftButton)
+            Me.Part_Remover_Todos = CType(target,Global.JaltaRioControls.JaltaRioButton)
             Return
         End If
         If (connectionId = 33) Then
-            Me.B_Retorna_Grade = CType(target,Global.IdealSoftControls.IdealSoftButton)
+            Me.B_Retorna_Grade = CType(target,Global.JaltaRioControls.JaltaRioButton)
             Return
         End If
         If (connectionId = 34) Then
-            Me.B_Recomecar = CType(target,Global.IdealSoftControls.IdealSoftButton)
+            Me.B_Recomecar = CType(target,Global.JaltaRioControls.JaltaRioButton)
             Return
         End If
         If (connectionId = 35) Then
-            Me.B_Cancelar = CType(target,Global.IdealSoftControls.IdealSoftButton)
+            Me.B_Cancelar = CType(target,Global.JaltaRioControls.JaltaRioButton)
             Return
         End If
         Me._contentLoaded = true
@@ -246,7 +246,7 @@ Partial Public Class Tela_Digita_Grade
     Sub System_Windows_Markup_IStyleConnector_Connect(ByVal connectionId As Integer, ByVal target As Object) Implements Global.System.Windows.Markup.IStyleConnector.Connect
         If (connectionId = 1) Then
             
-            Dim returnValue As Global.IdealSoftControls.IdealSoftTextBoxNumerico = CType(target,Global.IdealSoftControls.IdealSoftTextBoxNumerico)
+            Dim returnValue As Global.JaltaRioControls.JaltaRioTextBoxNumerico = CType(target,Global.JaltaRioControls.JaltaRioTextBoxNumerico)
             AddHandler returnValue.Valor_Changed, New Global.System.Windows.RoutedEventHandler(AddressOf Me.Valor_Valor_Changed)
         End If
     End Sub

@@ -1,7 +1,7 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports S9_Funcoes
 Imports S9_Classes
 
@@ -127,9 +127,9 @@ Public Class Tela_Digita_Grade
     ''' </summary>
     Private Sub Grid_Produtos_Grade_Alterou_Ordenacao(coluna As Object, e As Alterou_OrdenacaoEventArgs) Handles Grid_Produtos_Grade.Alterou_Ordenacao
 
-        If TypeOf e.Coluna Is IdealSoftDataGridColuna_Template Then
+        If TypeOf e.Coluna Is JaltaRioDataGridColuna_Template Then
 
-            Dim coluna_grade As IdealSoftDataGridColuna_Template = TryCast(e.Coluna, IdealSoftDataGridColuna_Template)
+            Dim coluna_grade As JaltaRioDataGridColuna_Template = TryCast(e.Coluna, JaltaRioDataGridColuna_Template)
 
             Select Case coluna_grade.Header
                 Case "Tamanho"
@@ -175,7 +175,7 @@ Public Class Tela_Digita_Grade
 
             Movimento_Item.Acha_Produto(Buscar_Produto_Grade.Text)
             ' Anything that is not of the product type is dropped the same way as an empty entry.
-            If Movimento_Item.Linha_Banco_Dados.Tipo <> IdealSoft_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Tipos_Prod_Serv._Produto) Then
+            If Movimento_Item.Linha_Banco_Dados.Tipo <> JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Tipos_Prod_Serv._Produto) Then
                 Controlador.Produto = New S9_Classe_Dados.View_Movimento_Prod_Serv
                 Controlador.Foto_Produto_Atual = Nothing
                 Return
@@ -272,7 +272,7 @@ Public Class Tela_Digita_Grade
                                                   If Cancelado = True Then Return
                                                   ' Checked again here because the selected row's type
                                                   ' is not guaranteed by the filter alone.
-                                                  If Entidade_Selecionada.Linha_Banco_Dados.Tipo <> IdealSoft_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Tipos_Prod_Serv._Produto) Then
+                                                  If Entidade_Selecionada.Linha_Banco_Dados.Tipo <> JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Tipos_Prod_Serv._Produto) Then
                                                       Dialogo.Exibir(Me.Tela_Raiz_Digita_Grade, Me.Tela_Em_Si_Digita_Grade, "Atenção", "Somente é possível selecionar produtos do tipo grade.", , , , , , , Buscar_Produto_Grade)
                                                       Return
                                                   End If

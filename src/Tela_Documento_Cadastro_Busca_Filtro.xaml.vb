@@ -3,10 +3,10 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports IdealSoft_Funcoes.Arvore_Visual
+Imports JaltaRio_Funcoes.Arvore_Visual
 Imports S9_Classes
 Imports S9_Classe_Dados
-Imports IdealSoft_Classe_Dados
+Imports JaltaRio_Classe_Dados
 Imports S9_Utilitarios_Dados
 Imports S9_Funcoes
 Imports S9_Ambiente
@@ -58,7 +58,7 @@ Public Class Tela_Documento_Cadastro_Busca_Filtro
 
 #Region " Areas - Busca "
 
-    Private Sub Busca_Area_Doc_Clicou_Lupa(sender As Object, e As IdealSoftControls.Clicou_LupaEventArgs) Handles Busca_Area_Doc.Clicou_Lupa
+    Private Sub Busca_Area_Doc_Clicou_Lupa(sender As Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles Busca_Area_Doc.Clicou_Lupa
         ' The text already typed in the area box is passed on to the area lookup.
         Tela_Pai.Controlador.Controlador_Filtro.Detalhe_Area.Selecionar(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Áreas - Busca", Tela_Pai.Buscar, Nothing, Busca_Area_Doc.Text, Nothing, Nothing, Nothing, "", Nothing, Nothing, New Thickness(200, 70, 200, 70), Tela_Pai.Buscar, False, False, Ambiente.Estilo_Borda_Fundo_Modulos.Padrao, Nothing, 0, True, True, True, "")
 

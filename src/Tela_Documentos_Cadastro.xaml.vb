@@ -10,8 +10,8 @@ Imports System.Windows.Media.Animation
 Imports S9_Utilitarios_Dados
 Imports S9_DirtyChecker
 Imports System.Data.SqlClient
-Imports IdealSoft_Funcoes
-Imports IdealSoftControls
+Imports JaltaRio_Funcoes
+Imports JaltaRioControls
 Imports S9_Ambiente
 Imports S9_Recursos
 Imports System.Data.Entity
@@ -88,7 +88,7 @@ Public Class DocumentRegistrationScreen
         End Set
     End Property
 
-    Private _Menu_Pai As IdealSoftMenu_Principal = Nothing
+    Private _Menu_Pai As JaltaRioMenu_Principal = Nothing
 
     Public Event Fechou_Tela()
     Public Event Gravou_Documento(ByVal Documento As View_Documentos)
@@ -498,7 +498,7 @@ Public Class DocumentRegistrationScreen
     ''' Configura(Nothing) so the overlay attaches to that window. Printing is hidden without
     ''' Menu_Pai because B_Imprimir_Click needs _Menu_Pai.
     ''' </summary>
-    Public Sub Exibir_Sem_Tela_Busca(ByVal Container As Grid, ByVal Container_Desabilitar As Grid, ByVal Janela_Externa As Window, ByVal Pesquisar As Boolean, ByVal Menu_Pai As IdealSoftMenu_Principal)
+    Public Sub Exibir_Sem_Tela_Busca(ByVal Container As Grid, ByVal Container_Desabilitar As Grid, ByVal Janela_Externa As Window, ByVal Pesquisar As Boolean, ByVal Menu_Pai As JaltaRioMenu_Principal)
 
         _Janela_Externa = Janela_Externa
         Abriu_Sem_Tela_Busca = True
@@ -557,7 +557,7 @@ Public Class DocumentRegistrationScreen
             If Tela_Pai.Acoplado Then
                 TXTextControl_Overlay.Owner = Localiza_Visual_Parent(Of Window)(Me)
             Else
-                TXTextControl_Overlay.Owner = Localiza_Visual_Parent(Of IdealSoftJanela_Host)(Tela_Pai)
+                TXTextControl_Overlay.Owner = Localiza_Visual_Parent(Of JaltaRioJanela_Host)(Tela_Pai)
             End If
 
             Tela_Viwebox = Localiza_Visual_Parent(Of Viewbox)(Me)
@@ -632,7 +632,7 @@ Public Class DocumentRegistrationScreen
     ''' The spinner exists only when the search came from Exibir_Sem_Tela_Busca. A search error is
     ''' shown in a dialog.
     ''' </summary>
-    Private Sub _Controlador_Pesquisa_Concluida(sender As Object, e As IdealSoft_Classe_Dados.Pesquisa_ConcluidaEventArgs) Handles _Controlador.Pesquisa_Concluida
+    Private Sub _Controlador_Pesquisa_Concluida(sender As Object, e As JaltaRio_Classe_Dados.Pesquisa_ConcluidaEventArgs) Handles _Controlador.Pesquisa_Concluida
 
         e.Handled = True
 
@@ -927,9 +927,9 @@ Public Class DocumentRegistrationScreen
                                                                   Grava_Log("Apagou registro: " & Nome, Funcoes_Util_Dados.Tipo_Log.Apagar)
                                                                   _DChecker.Start()
                                                                   B_Novo_Click()
-                                                              Catch ex As IdealSoft_Classe_Dados.Excecoes.Falha_Insercao
+                                                              Catch ex As JaltaRio_Classe_Dados.Excecoes.Falha_Insercao
                                                                   Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message,,,,,,, B_Voltar)
-                                                              Catch ex As IdealSoft_Classe_Dados.Excecoes.Falha_Exclusao
+                                                              Catch ex As JaltaRio_Classe_Dados.Excecoes.Falha_Exclusao
                                                                   Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Mensagem_Geral,,,,,,, B_Apagar)
                                                               Catch ex As Exception
                                                                   Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message,,,,,,, B_Apagar)
@@ -960,7 +960,7 @@ Public Class DocumentRegistrationScreen
     ''' the close is always cancelled here after Fechou_Tela is raised, leaving removal to the
     ''' handlers of that event.
     ''' </summary>
-    Private Sub Botoes_Controle_Tela_Antes_Fechar(ByVal sender As Object, ByVal e As IdealSoftControls.ControleTelaEventArgs) Handles Botoes_Controle_Tela.Antes_Fechar
+    Private Sub Botoes_Controle_Tela_Antes_Fechar(ByVal sender As Object, ByVal e As JaltaRioControls.ControleTelaEventArgs) Handles Botoes_Controle_Tela.Antes_Fechar
         If Not Abriu_Sem_Tela_Busca Then
             e.Cancelar = Not _DChecker.Confirma_Cancelar_Alteracoes(B_Gravar, "Existem alterações não gravadas. Deseja sair assim mesmo?")
             If Not e.Cancelar Then

@@ -1,8 +1,8 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports IdealSoftControls
-Imports IdealSoft_Classe_Dados
+Imports JaltaRioControls
+Imports JaltaRio_Classe_Dados
 Imports S9_Classes
 Imports S9_Classe_Dados
 Imports S9_Ambiente
@@ -15,7 +15,7 @@ Imports System.Windows.Threading
 ''' Interaction logic for Tela_Documentos_Manutencao.xaml
 ''' </summary>
 Partial Public Class DocumentosManutencaoScreen
-    Inherits IdealSoftTela_Acoplavel
+    Inherits JaltaRioTela_Acoplavel
 
 #Region "Propiedades"
     ''' <summary>

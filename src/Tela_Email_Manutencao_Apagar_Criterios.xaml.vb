@@ -41,7 +41,7 @@ Public Class Tela_Email_Manutencao_Apagar_Criterios
 #End Region
 
 #Region "Botões Gerais"
-    Private Sub Funcionario_Criterios_Busca_Clicou_Lupa(sender As Object, e As IdealSoftControls.Clicou_LupaEventArgs) Handles Funcionario_Criterios_Busca.Clicou_Lupa
+    Private Sub Funcionario_Criterios_Busca_Clicou_Lupa(sender As Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles Funcionario_Criterios_Busca.Clicou_Lupa
         _Pesquisa_Funcionarios = New Tela_Busca_Simples(Of S9DbContext,
                                                           Funcionarios,
                                                           Funcionarios,

@@ -1,4 +1,4 @@
-Imports IdealSoftControls
+Imports JaltaRioControls
 
 Imports S9_Classes
 Imports System.Windows
@@ -7,11 +7,11 @@ Imports System.Windows.Input
 Imports S9_Ambiente
 Imports S9_Funcoes
 Imports S9_Classe_Dados
-Imports IdealSoft_Classe_Dados
+Imports JaltaRio_Classe_Dados
 
 Public Class Tela_Envio_Avulson
 
-	Inherits IdealSoftTela_Acoplavel
+	Inherits JaltaRioTela_Acoplavel
 
 #Region "PROPRIEDADES"
 

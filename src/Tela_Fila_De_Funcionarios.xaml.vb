@@ -1,5 +1,5 @@
 Imports System.Windows.Input
-Imports IdealSoft_Classe_Dados
+Imports JaltaRio_Classe_Dados
 Imports S9_Classes
 Imports S9_Funcoes
 Public Class Tela_Fila_De_Funcionarios
@@ -56,7 +56,7 @@ Public Class Tela_Fila_De_Funcionarios
     '************************************************************************************
     '                               SUB E FUNC
     '************************************************************************************
-    Private Sub Botoes_Controle_Tela_Antes_Fechar(sender As Object, e As IdealSoftControls.ControleTelaEventArgs) Handles Botoes_Controle_Tela.Antes_Fechar
+    Private Sub Botoes_Controle_Tela_Antes_Fechar(sender As Object, e As JaltaRioControls.ControleTelaEventArgs) Handles Botoes_Controle_Tela.Antes_Fechar
         ' Cancels the default close so the screen is closed only through the animated hide below,
         ' whose callback raises Fechou_Tela. If removing the user from the queue fails, the error
         ' is shown and the screen still hides.
@@ -110,7 +110,7 @@ Public Class Tela_Fila_De_Funcionarios
     Private Sub B_Ajuda_Erro_Movimento_Click(sender As Object, e As Windows.RoutedEventArgs) Handles B_Ajuda_Erro_Movimento.Click
         ' A new popup opens only when none exists or the last one is closed. Clicks while it is
         ' open do nothing.
-        If _Ajuda_Erro_Movimento Is Nothing OrElse _Ajuda_Erro_Movimento.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Fechada Then
+        If _Ajuda_Erro_Movimento Is Nothing OrElse _Ajuda_Erro_Movimento.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechada Then
             _Ajuda_Erro_Movimento = New UC_Ajuda_Erro_Movimento
             _Ajuda_Erro_Movimento.Mostrar(Me, B_Ajuda_Erro_Movimento, Nothing)
         End If

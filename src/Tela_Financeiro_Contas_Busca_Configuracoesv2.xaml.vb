@@ -9,7 +9,7 @@ Partial Public Class ReceivableAccountSearchSettingsScreen
 
     Private WithEvents _DChecker As S9_DirtyChecker.DirtyChecker
     Public Controlador As Classe_Financeiro_Contas_Filtros_Configuracoes_v2
-    Dim _idealSoftTextBox As IdealSoftControls.IdealSoftTextBox
+    Dim _idealSoftTextBox As JaltaRioControls.JaltaRioTextBox
 
     Private _Gravou_Alteracao As Boolean
 
@@ -108,7 +108,7 @@ Partial Public Class ReceivableAccountSearchSettingsScreen
         End Select
     End Sub
 
-    Private Sub B_Gravar_Contas_Rec_Busca_Config_Valida_Gravacao(sender As System.Object, e As IdealSoftControls.Valida_GravacaoEventArgs) Handles B_Gravar_Contas_Rec_Busca_Config.Valida_Gravacao
+    Private Sub B_Gravar_Contas_Rec_Busca_Config_Valida_Gravacao(sender As System.Object, e As JaltaRioControls.Valida_GravacaoEventArgs) Handles B_Gravar_Contas_Rec_Busca_Config.Valida_Gravacao
         ' Used as the dialog's focus target when the failing field name matches no case below.
         Dim Controle As Control = B_Gravar_Contas_Rec_Busca_Config
 
@@ -183,7 +183,7 @@ Partial Public Class ReceivableAccountSearchSettingsScreen
 
     Private Sub Opcoes_Gerais_Campo1_Box_SelectionChanged(sender As Object, e As System.Windows.Controls.SelectionChangedEventArgs) Handles Opcoes_Gerais_Campo1_Box.SelectionChanged
         ' Pushes the selection into the controller before Campo1..3 are compared below.
-        Opcoes_Gerais_Campo1_Box.GetBindingExpression(IdealSoftControls.IdealSoftComboBox.SelectedValueProperty).UpdateSource()
+        Opcoes_Gerais_Campo1_Box.GetBindingExpression(JaltaRioControls.JaltaRioComboBox.SelectedValueProperty).UpdateSource()
 
         ' Box 1's warning clears when it differs from either other field. Boxes 2 and 3 clear
         ' together only when they differ. Example: Campo1=A, Campo2=B, Campo3=B clears box 1, but
@@ -199,7 +199,7 @@ Partial Public Class ReceivableAccountSearchSettingsScreen
     End Sub
 
     Private Sub Opcoes_Gerais_Campo2_Box_SelectionChanged(sender As Object, e As System.Windows.Controls.SelectionChangedEventArgs) Handles Opcoes_Gerais_Campo2_Box.SelectionChanged
-        Opcoes_Gerais_Campo2_Box.GetBindingExpression(IdealSoftControls.IdealSoftComboBox.SelectedValueProperty).UpdateSource()
+        Opcoes_Gerais_Campo2_Box.GetBindingExpression(JaltaRioControls.JaltaRioComboBox.SelectedValueProperty).UpdateSource()
         If Controlador.Campo1 <> Controlador.Campo2 Or Controlador.Campo1 <> Controlador.Campo3 Then
             Opcoes_Gerais_Campo1_Box.Mensagem_Atencao = ""
         End If
@@ -210,7 +210,7 @@ Partial Public Class ReceivableAccountSearchSettingsScreen
     End Sub
 
     Private Sub Opcoes_Gerais_Campo3_Box_SelectionChanged(sender As Object, e As System.Windows.Controls.SelectionChangedEventArgs) Handles Opcoes_Gerais_Campo3_Box.SelectionChanged
-        Opcoes_Gerais_Campo3_Box.GetBindingExpression(IdealSoftControls.IdealSoftComboBox.SelectedValueProperty).UpdateSource()
+        Opcoes_Gerais_Campo3_Box.GetBindingExpression(JaltaRioControls.JaltaRioComboBox.SelectedValueProperty).UpdateSource()
         If Controlador.Campo1 <> Controlador.Campo2 Or Controlador.Campo1 <> Controlador.Campo3 Then
             Opcoes_Gerais_Campo1_Box.Mensagem_Atencao = ""
         End If

@@ -17,9 +17,9 @@ Public Class Tela_Financeiro_Contas_Busca_Fiscal
     Sub New(ByVal Controlador As S9_Classes.IControlador_Financeiro_Busca, ByVal Verifica_Permissao_Tela_Configuracao As S9_Classes.IVerifica_Permissao_Tela_Configuracao_Busca, Optional ByVal Fechar_Tela_Automaticamente As Boolean = True, Optional ByVal Tela_Raiz_Pai As Controls.Grid = Nothing, Optional ByVal Tela_Em_Si_Pai As Controls.Grid = Nothing)
         MyBase.New(Controlador, Verifica_Permissao_Tela_Configuracao, Fechar_Tela_Automaticamente, Tela_Raiz_Pai, Tela_Em_Si_Pai)
 
-        IdealSoft_Funcoes.Modulo_Visibilidade.SetVisibilidade_Atual(Valor_Situacoes_Custodiado, False, Windows.Visibility.Collapsed, Nothing)
-        IdealSoft_Funcoes.Modulo_Visibilidade.SetVisibilidade_Atual(Valor_Situacoes_Descontado, False, Windows.Visibility.Collapsed, Nothing)
-        IdealSoft_Funcoes.Modulo_Visibilidade.SetVisibilidade_Atual(Valor_Situacoes_Descontado_Baixado, False, Windows.Visibility.Collapsed, Nothing)
+        JaltaRio_Funcoes.Modulo_Visibilidade.SetVisibilidade_Atual(Valor_Situacoes_Custodiado, False, Windows.Visibility.Collapsed, Nothing)
+        JaltaRio_Funcoes.Modulo_Visibilidade.SetVisibilidade_Atual(Valor_Situacoes_Descontado, False, Windows.Visibility.Collapsed, Nothing)
+        JaltaRio_Funcoes.Modulo_Visibilidade.SetVisibilidade_Atual(Valor_Situacoes_Descontado_Baixado, False, Windows.Visibility.Collapsed, Nothing)
 
         ' Card and check payment groups are turned off. Their grid columns and filters are
         ' also removed below, so none of them can be reached from this screen.
@@ -71,8 +71,8 @@ Public Class Tela_Financeiro_Contas_Busca_Fiscal
     Protected Overrides Sub Atualizar_Situacoes_Conta()
         MyBase.Atualizar_Situacoes_Conta()
 
-        IdealSoft_Funcoes.Modulo_Visibilidade.SetVisibilidade_Atual(Valor_Situacoes_Custodiado, False, Windows.Visibility.Collapsed, Nothing)
-        IdealSoft_Funcoes.Modulo_Visibilidade.SetVisibilidade_Atual(Valor_Situacoes_Descontado, False, Windows.Visibility.Collapsed, Nothing)
-        IdealSoft_Funcoes.Modulo_Visibilidade.SetVisibilidade_Atual(Valor_Situacoes_Descontado_Baixado, False, Windows.Visibility.Collapsed, Nothing)
+        JaltaRio_Funcoes.Modulo_Visibilidade.SetVisibilidade_Atual(Valor_Situacoes_Custodiado, False, Windows.Visibility.Collapsed, Nothing)
+        JaltaRio_Funcoes.Modulo_Visibilidade.SetVisibilidade_Atual(Valor_Situacoes_Descontado, False, Windows.Visibility.Collapsed, Nothing)
+        JaltaRio_Funcoes.Modulo_Visibilidade.SetVisibilidade_Atual(Valor_Situacoes_Descontado_Baixado, False, Windows.Visibility.Collapsed, Nothing)
     End Sub
 End Class

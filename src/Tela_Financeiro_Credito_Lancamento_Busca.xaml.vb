@@ -8,7 +8,7 @@ Imports System.Collections.ObjectModel
 Imports S9_Classes
 Imports S9_Funcoes
 Imports S9_Excecao
-Imports IdealSoftControls
+Imports JaltaRioControls
 
 ''' <summary>
 ''' Search panel for credit entries. Its DataContext is the parent's Controlador.Filtro_Busca, so
@@ -23,7 +23,7 @@ Public Class CreditEntrySearchScreen
             ' A Static local in an instance property is kept per instance. The lookup runs only on
             ' the first Get, and later calls return that cached result even if the visual tree
             ' changes.
-            Static _Tela_Pai As DockedScreen = IdealSoft_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of DockedScreen)(Me)
+            Static _Tela_Pai As DockedScreen = JaltaRio_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of DockedScreen)(Me)
 
             Return _Tela_Pai
         End Get

@@ -93,15 +93,15 @@ Public Class Tela_Financeiro_Minha_Lista_Manutencao_Fiscal
 
         ' Both grids must have columns tagged 16 and 17. FirstOrDefault returns Nothing
         ' otherwise, and setting Header on it throws.
-        DataGrid_Lista_Filtrada.Columns.FirstOrDefault(Function(F As IdealSoftControls.IdealsoftDataGridColumn) F.Tag = 16).Header = "Valor Rec"
-        DataGrid_Lista_Filtrada.Columns.FirstOrDefault(Function(F As IdealSoftControls.IdealsoftDataGridColumn) F.Tag = 17).Header = "Data Rec"
+        DataGrid_Lista_Filtrada.Columns.FirstOrDefault(Function(F As JaltaRioControls.JaltaRioDataGridColumn) F.Tag = 16).Header = "Valor Rec"
+        DataGrid_Lista_Filtrada.Columns.FirstOrDefault(Function(F As JaltaRioControls.JaltaRioDataGridColumn) F.Tag = 17).Header = "Data Rec"
 
-        DataGrid_Minha_Lista.Columns.FirstOrDefault(Function(F As IdealSoftControls.IdealsoftDataGridColumn) F.Tag = 16).Header = "Valor Rec"
-        DataGrid_Minha_Lista.Columns.FirstOrDefault(Function(F As IdealSoftControls.IdealsoftDataGridColumn) F.Tag = 17).Header = "Data Rec"
+        DataGrid_Minha_Lista.Columns.FirstOrDefault(Function(F As JaltaRioControls.JaltaRioDataGridColumn) F.Tag = 16).Header = "Valor Rec"
+        DataGrid_Minha_Lista.Columns.FirstOrDefault(Function(F As JaltaRioControls.JaltaRioDataGridColumn) F.Tag = 17).Header = "Data Rec"
 
         If Lista_Visibilidade IsNot Nothing Then
             For Each Coluna_Visibilidade As Integer In Lista_Visibilidade
-                For Each Coluna As IdealSoftControls.IdealsoftDataGridColumn In DataGrid_Lista_Filtrada.Columns
+                For Each Coluna As JaltaRioControls.JaltaRioDataGridColumn In DataGrid_Lista_Filtrada.Columns
                     ' Exit For stops at the first match, so only the first column carrying a
                     ' given tag is collapsed in each grid.
                     If Coluna.Tag = Coluna_Visibilidade Then
@@ -109,7 +109,7 @@ Public Class Tela_Financeiro_Minha_Lista_Manutencao_Fiscal
                         Exit For
                     End If
                 Next
-                For Each Coluna As IdealSoftControls.IdealsoftDataGridColumn In DataGrid_Minha_Lista.Columns
+                For Each Coluna As JaltaRioControls.JaltaRioDataGridColumn In DataGrid_Minha_Lista.Columns
                     If Coluna.Tag = Coluna_Visibilidade Then
                         Coluna.Visibility = Windows.Visibility.Collapsed
                         Exit For

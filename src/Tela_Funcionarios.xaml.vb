@@ -5,7 +5,7 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
 Imports System.Windows.Media.Animation
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports S9_Ambiente
 Imports S9_Classe_Dados
 Imports S9_Classe_Dados.Util.Log
@@ -391,7 +391,7 @@ Partial Public Class Tela_Funcionarios
             _Gravou_Primeiro = True
             _Exibe_Ajuda = False
 
-            If _ajudaCopiarCadastro Is Nothing OrElse _ajudaCopiarCadastro.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Oculto Then
+            If _ajudaCopiarCadastro Is Nothing OrElse _ajudaCopiarCadastro.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Oculto Then
 
                 If IsVisible Then
 
@@ -407,7 +407,7 @@ Partial Public Class Tela_Funcionarios
 
     End Sub
 
-    Private Sub B_Gravar_Valida_Gravacao(ByVal sender As Object, ByVal e As IdealSoftControls.Valida_GravacaoEventArgs) Handles B_Gravar.Valida_Gravacao
+    Private Sub B_Gravar_Valida_Gravacao(ByVal sender As Object, ByVal e As JaltaRioControls.Valida_GravacaoEventArgs) Handles B_Gravar.Valida_Gravacao
 
         ' B_Novo gets focus after an error dialog unless a handler below picks a specific field.
         Dim Componente_Focar As System.Windows.Controls.Control = B_Novo
@@ -660,7 +660,7 @@ Partial Public Class Tela_Funcionarios
             e.Ocorreu_Erro = True
 
             ' An unrecognised field name leaves the Cadastrais tab selected and focus on B_Novo.
-            Dim MenuFoco As IdealSoftSliderItem = Aba_Cadastrais
+            Dim MenuFoco As JaltaRioSliderItem = Aba_Cadastrais
 
             Select Case Ex.Nome_Campo
                 Case "Limitar Situações"
@@ -680,7 +680,7 @@ Partial Public Class Tela_Funcionarios
                     Slider_Menu.Seleciona_UserControl(Of UserControl)(MenuFoco.UserControl, Componente_Focar)
                 End Sub
 
-        Catch Ex As IdealSoft_Classe_Dados.Excecoes.Chave_Duplicada
+        Catch Ex As JaltaRio_Classe_Dados.Excecoes.Chave_Duplicada
 
             e.Ocorreu_Erro = True
 
@@ -822,7 +822,7 @@ Partial Public Class Tela_Funcionarios
 
     Private Sub Tela_Funcionarios_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Input.KeyEventArgs) Handles Me.KeyDown
 
-        If IdealSoft_Funcoes.Teclado.IsKeyDown(Keyboard.PrimaryDevice, IdealSoft_Funcoes.Teclado.Teclas_Sistema.Tecla_CTRL) Then
+        If JaltaRio_Funcoes.Teclado.IsKeyDown(Keyboard.PrimaryDevice, JaltaRio_Funcoes.Teclado.Teclas_Sistema.Tecla_CTRL) Then
 
             Select Case e.Key
 
@@ -1395,7 +1395,7 @@ Partial Public Class Tela_Funcionarios
                 ' employee's child lists stay as they were.
                 Propriedades_Ignoradas.AddRange(Controlador.Linha_Pesquisa.GetType().GetProperties().Where(Function(P) P.PropertyType.GetProperty("Count") IsNot Nothing).Select(Function(P) P.Name).ToList())
 
-                IdealSoft_Funcoes.Objetos.Transfere_Dados(Of Object, Funcionarios)(Controlador.Linha_Pesquisa, Controlador.Linha, Propriedades_Ignoradas.ToArray(), Nothing, False)
+                JaltaRio_Funcoes.Objetos.Transfere_Dados(Of Object, Funcionarios)(Controlador.Linha_Pesquisa, Controlador.Linha, Propriedades_Ignoradas.ToArray(), Nothing, False)
 
                 Controlador.Envia_Propriedade_Detalhes()
 

@@ -4,7 +4,7 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
 Imports System.Windows.Media.Animation
-Imports IdealSoft_Classe_Dados
+Imports JaltaRio_Classe_Dados
 Imports S9_Classe_Dados
 Imports S9_Classes
 Imports S9_Email
@@ -13,7 +13,7 @@ Imports S9_Funcoes
 Imports S9_Utilitarios_Dados
 
 Partial Public Class ServiceOrderImportScreen
-    Inherits IdealSoftControls.IdealSoftTela_Acoplavel
+    Inherits JaltaRioControls.JaltaRioTela_Acoplavel
 
     Public Event Copiar_Detalhes_OS(args As Copiar_Detalhes_OS_EventArgs)
 
@@ -269,10 +269,10 @@ Partial Public Class ServiceOrderImportScreen
         S9_Utilitarios_Dados.Funcoes_Util_Dados.Gravar_Log(S9_Utilitarios_Dados.Funcoes_Util_Dados.Modulo_Log.Formula_de_Vendas, Tela_Enum, Tipo, S9_Utilitarios_Dados.Funcoes_Util_Dados.Nivel_Log.Nivel_Normal, Descricao, 0, 0, "", S9_Ambiente.Ambiente.Filial_Atual.Instancia.Ordem, 0, False)
     End Sub
 
-    Private Sub DataGrid_Resultados_Alterou_Ordenacao(coluna As Object, e As IdealSoftControls.Alterou_OrdenacaoEventArgs) Handles DataGrid_Resultados.Alterou_Ordenacao
+    Private Sub DataGrid_Resultados_Alterou_Ordenacao(coluna As Object, e As JaltaRioControls.Alterou_OrdenacaoEventArgs) Handles DataGrid_Resultados.Alterou_Ordenacao
         ' Only template columns can swap their cell template.
-        If TypeOf e.Coluna Is IdealSoftControls.IdealSoftDataGridColuna_Template Then
-            Dim Coluna_Template As IdealSoftControls.IdealSoftDataGridColuna_Template = e.Coluna
+        If TypeOf e.Coluna Is JaltaRioControls.JaltaRioDataGridColuna_Template Then
+            Dim Coluna_Template As JaltaRioControls.JaltaRioDataGridColuna_Template = e.Coluna
 
             ' The Cliente cell highlights whichever field it is sorted on: the code for
             ' Codigo_Cliente, the name for any other sort path.

@@ -4,7 +4,7 @@ Imports S9_Utilitarios_Dados
 Imports S9_DirtyChecker
 Imports S9_Ambiente
 Imports S9_Funcoes
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports S9_Excecao.Excecoes.Validacao
 Imports System.Data.Linq.SqlClient
 Imports System.Windows
@@ -14,7 +14,7 @@ Imports System.Windows.Interop
 
 
 Public Class Tela_Impressao_Etiquetas_Prod_Serv 
-    Inherits IdealSoftTela_Acoplavel
+    Inherits JaltaRioTela_Acoplavel
 #Region " Açoes relacionadas a declaração da tela "
 #Region " Variáveis Globais da tela"
     Private WithEvents _DChecker As New DirtyChecker

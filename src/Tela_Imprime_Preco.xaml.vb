@@ -1,7 +1,7 @@
 Imports System.Threading.Tasks
 Imports System.Data.Entity
-Imports IdealSoftControls
-Imports IdealSoft_Classe_Dados.Excecoes
+Imports JaltaRioControls
+Imports JaltaRio_Classe_Dados.Excecoes
 Imports S9_Ambiente
 Imports S9_Classe_Dados
 Imports S9_Classe_Dados.Util.Log
@@ -517,7 +517,7 @@ Public Class Tela_Imprime_Preco
         '-------------------------------------------------------------------------------------
         '                        Processos-ajuda da tela e função
         '-------------------------------------------------------------------------------------
-        If _helpPopup Is Nothing OrElse _helpPopup.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Fechado Then
+        If _helpPopup Is Nothing OrElse _helpPopup.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechado Then
             _helpPopup = New Ajuda_Arquivo_Balanca
 
             _helpPopup.Mostrar(Me, B_Ajuda_Arquivo_Balanca)

@@ -1,10 +1,10 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports IdealSoftControls
+Imports JaltaRioControls
 
 Partial Public Class Tela_Industria_Composicao_Produtos
-    Inherits IdealSoftTela_Acoplavel
+    Inherits JaltaRioTela_Acoplavel
 
     Private Popup_Ajuda As Ajuda_Composicao_Produto
 
@@ -12,7 +12,7 @@ Partial Public Class Tela_Industria_Composicao_Produtos
 
         ' Clicks while the popup is still open do nothing; once it is closed, a fresh instance
         ' replaces the old one.
-        If Popup_Ajuda Is Nothing OrElse Popup_Ajuda.Situacao = IdealSoftPopup_Situacao.Fechado Then
+        If Popup_Ajuda Is Nothing OrElse Popup_Ajuda.Situacao = JaltaRioPopup_Situacao.Fechado Then
 
             Popup_Ajuda = New Ajuda_Composicao_Produto
             Popup_Ajuda.Mostrar(Me, B_Ajuda_Composicao_Produto, Nothing)

@@ -9,8 +9,8 @@ Imports S9_Funcoes.Dialogo
 Imports S9_Funcoes.Seguranca
 Imports S9_Utilitarios_Dados
 Imports S9_Utilitarios_Dados.Funcoes_Util_Dados
-Imports IdealSoft_Funcoes
-Imports IdealSoftControls
+Imports JaltaRio_Funcoes
+Imports JaltaRioControls
 Imports System.ComponentModel
 Imports System.Windows
 Imports System.Windows.Controls
@@ -261,9 +261,9 @@ Public Class PrintLayoutScreen
                         ' confirmation from prompting right after a delete.
                         _DC.Start()
                         Button_Novo_Click()
-                    Catch ex As IdealSoft_Classe_Dados.Excecoes.Falha_Insercao
+                    Catch ex As JaltaRio_Classe_Dados.Excecoes.Falha_Insercao
                         Exibir(Tela_Raiz, Tela_em_Si, "Atenção", ex.Message, Botao_Focado:=Button_Buscar)
-                    Catch ex As IdealSoft_Classe_Dados.Excecoes.Falha_Exclusao
+                    Catch ex As JaltaRio_Classe_Dados.Excecoes.Falha_Exclusao
                         ' Falha_Exclusao exposes its text through Mensagem_Geral rather than
                         ' Message.
                         Exibir(Tela_Raiz, Tela_em_Si, "Atenção", ex.Mensagem_Geral, Botao_Focado:=Button_Apagar)
@@ -438,7 +438,7 @@ Public Class PrintLayoutScreen
 
     Private Sub Menu_Opcoes_Click(sender As Object, e As RoutedEventArgs)
 
-        Select Case S9_Funcoes.Funcoes.Menus.Retorna_Menu_Clicado(CType(e.OriginalSource, IdealSoftMenuItem))
+        Select Case S9_Funcoes.Funcoes.Menus.Retorna_Menu_Clicado(CType(e.OriginalSource, JaltaRioMenuItem))
             Case "MENU_IMPORTAR"
                 Try
                     ' A confirmation is needed only when the grid already has items. After "Sim",
@@ -575,14 +575,14 @@ Public Class PrintLayoutScreen
                             If D.Botao_Selecionado = "Sim" Then
                                 ' Dpi is set from the screen's vertical DPI before every Shop8
                                 ' import, on both branches.
-                                Controlador_Layout.Dpi = IdealSoft_Funcoes.Sistema.Dpi_Y
+                                Controlador_Layout.Dpi = JaltaRio_Funcoes.Sistema.Dpi_Y
                                 Grid_Layout.Lista_Itens.Clear()
                                 _Controlador_Layout.Nova_Linha()
                                 Importar_Arquivo_Shop8()
                             End If
                         End Sub
                 Else
-                    Controlador_Layout.Dpi = IdealSoft_Funcoes.Sistema.Dpi_Y
+                    Controlador_Layout.Dpi = JaltaRio_Funcoes.Sistema.Dpi_Y
                     Importar_Arquivo_Shop8()
                 End If
         End Select
@@ -816,7 +816,7 @@ Public Class PrintLayoutScreen
         If Converte_Para_Classe_Dados Then
 
             Controlador_Layout.Controlador_Campos.Lista.Clear()
-            For Each item As IdealSoftLayoutConfiguravelItem In Grid_Layout.Lista_Itens
+            For Each item As JaltaRioLayoutConfiguravelItem In Grid_Layout.Lista_Itens
                 Dim Campo_Impresso As New Layout_Impressao_Campos
                 With Campo_Impresso
                     .Coluna = item.Coluna_Inicio
@@ -828,22 +828,22 @@ Public Class PrintLayoutScreen
                     ' Types are compared with Is GetType, not TypeOf. A subclass of
                     ' IdealSoftLayoutConfiguravelItem that is not one of these four exact types
                     ' falls into the text branch, and that branch needs Content to be a TextBlock.
-                    If item.GetType Is GetType(IdealSoftLayoutConfiguravelItem_Imagem) Then
-                        Dim Item_Imagem = CType(item, IdealSoftLayoutConfiguravelItem_Imagem)
+                    If item.GetType Is GetType(JaltaRioLayoutConfiguravelItem_Imagem) Then
+                        Dim Item_Imagem = CType(item, JaltaRioLayoutConfiguravelItem_Imagem)
                         .Imagem = Item_Imagem.Imagem_String
                         .Campo_Nome = "Imagem"
                         .Tipo_Campo = Ex_Enumeradores.Ler_Codigo(Classe_Layout_Impressao.Tipos_Campo.Imagem)
-                    ElseIf item.GetType Is GetType(IdealSoftLayoutConfiguravelItem_Borda) Then
+                    ElseIf item.GetType Is GetType(JaltaRioLayoutConfiguravelItem_Borda) Then
                         .Campo_Nome = "Borda"
-                        Dim Item_Borda = CType(item, IdealSoftLayoutConfiguravelItem_Borda)
+                        Dim Item_Borda = CType(item, JaltaRioLayoutConfiguravelItem_Borda)
                         ' Any radius above zero is saved as rounded. Loading turns rounded back
                         ' into a radius of 5, so a radius of 2 reloads as 5.
                         .Borda_Arredondada = Item_Borda.Corner_Radius_Borda > 0
                         .Tipo_Campo = Ex_Enumeradores.Ler_Codigo(Classe_Layout_Impressao.Tipos_Campo.Borda)
-                    ElseIf item.GetType Is GetType(IdealSoftLayoutConfiguravelItem_Borda_Repeticao) Then
+                    ElseIf item.GetType Is GetType(JaltaRioLayoutConfiguravelItem_Borda_Repeticao) Then
                         .Campo_Nome = "Repeticao"
                         .Tipo_Campo = Ex_Enumeradores.Ler_Codigo(Classe_Layout_Impressao.Tipos_Campo.Linha_Repeticao)
-                    ElseIf item.GetType Is GetType(IdealSoftLayoutConfiguravelItem_Borda_Totalizadora) Then
+                    ElseIf item.GetType Is GetType(JaltaRioLayoutConfiguravelItem_Borda_Totalizadora) Then
                         .Campo_Nome = "Totalizacao"
                         .Tipo_Campo = Ex_Enumeradores.Ler_Codigo(Classe_Layout_Impressao.Tipos_Campo.Linha_Totalizadora_Campo)
                     Else
@@ -905,24 +905,24 @@ Public Class PrintLayoutScreen
             If Not String.IsNullOrWhiteSpace(Campo_Impresso.Campo_Banco) Then
                 Linha_Layout = Controlador_Layout.Retorna_Classe(Ex_Enumeradores.Ler_Item(Of Enumerador.Layout_Configuravel.Enum_Tipos_Layout, String)(Controlador_Layout.Linha.Tipo_Layout, False), Campo_Impresso.Campo_Nome)
             End If
-            Dim Item_Gerado As IdealSoftLayoutConfiguravelItem
+            Dim Item_Gerado As JaltaRioLayoutConfiguravelItem
             Select Case Campo_Impresso.Tipo_Campo
                 Case Ex_Enumeradores.Ler_Codigo(Classe_Layout_Impressao.Tipos_Campo.Imagem)
                     Dim conv As New ImageSourceConverter
-                    Item_Gerado = New IdealSoftLayoutConfiguravelItem_Imagem(Campo_Impresso.Imagem)
+                    Item_Gerado = New JaltaRioLayoutConfiguravelItem_Imagem(Campo_Impresso.Imagem)
                     Item_Gerado.Altura_Maxima = 0
                     Item_Gerado.Largura_Maxima = 0
                 Case Ex_Enumeradores.Ler_Codigo(Classe_Layout_Impressao.Tipos_Campo.Borda)
-                    Item_Gerado = New IdealSoftLayoutConfiguravelItem_Borda
+                    Item_Gerado = New JaltaRioLayoutConfiguravelItem_Borda
                     Item_Gerado.Altura_Maxima = 0
                     Item_Gerado.Largura_Maxima = 0
-                    CType(Item_Gerado, IdealSoftLayoutConfiguravelItem_Borda).Corner_Radius_Borda = If(Campo_Impresso.Borda_Arredondada = True, 5, 0)
+                    CType(Item_Gerado, JaltaRioLayoutConfiguravelItem_Borda).Corner_Radius_Borda = If(Campo_Impresso.Borda_Arredondada = True, 5, 0)
                 Case Ex_Enumeradores.Ler_Codigo(Classe_Layout_Impressao.Tipos_Campo.Linha_Repeticao)
-                    Item_Gerado = New IdealSoftLayoutConfiguravelItem_Borda_Repeticao
+                    Item_Gerado = New JaltaRioLayoutConfiguravelItem_Borda_Repeticao
                     Item_Gerado.Altura_Maxima = 0
                     Item_Gerado.Largura_Maxima = 0
                 Case Ex_Enumeradores.Ler_Codigo(Classe_Layout_Impressao.Tipos_Campo.Linha_Totalizadora_Campo)
-                    Item_Gerado = New IdealSoftLayoutConfiguravelItem_Borda_Totalizadora
+                    Item_Gerado = New JaltaRioLayoutConfiguravelItem_Borda_Totalizadora
                     Item_Gerado.Altura_Maxima = 0
                     Item_Gerado.Largura_Maxima = 0
                 Case Else
@@ -932,7 +932,7 @@ Public Class PrintLayoutScreen
                     Fonte = If(Campo_Impresso.Fonte IsNot Nothing AndAlso Campo_Impresso.Fonte.Trim.Length <> 0, CStr(Campo_Impresso.Fonte), "Segoe UI")
                     If Controlador_Layout.Linha.Formato_Layout = "M" Then Fonte = "Courier New"
 
-                    Item_Gerado = New IdealSoftLayoutConfiguravelItem()
+                    Item_Gerado = New JaltaRioLayoutConfiguravelItem()
                     If Controlador_Layout.Linha.Formato_Layout = "M" Then Item_Gerado.Fonte_Real_Matricial = CStr(Campo_Impresso.Fonte)
                     Item_Gerado.Tamanho_Fonte = Campo_Impresso.Tamanho_Fonte
                     Item_Gerado.Altura_Maxima = 0
@@ -1064,10 +1064,10 @@ Public Class PrintLayoutScreen
             Exit Sub
         End If
 
-        Dim Item As IdealSoftLayoutConfiguravelItem = CType(Grid_Layout.SelectedItem, IdealSoftLayoutConfiguravelItem)
+        Dim Item As JaltaRioLayoutConfiguravelItem = CType(Grid_Layout.SelectedItem, JaltaRioLayoutConfiguravelItem)
         Dim NomeDescricao As String = ""
         Dim Fonte As String = ""
-        If Item.GetType Is GetType(IdealSoftLayoutConfiguravelItem) Then
+        If Item.GetType Is GetType(JaltaRioLayoutConfiguravelItem) Then
             NomeDescricao = CType(Item.Content, TextBlock).Text
 
             ' In "M" layouts, the font shown is taken from the stored field that matches by name,
@@ -1088,13 +1088,13 @@ Public Class PrintLayoutScreen
                 Fonte = "Fonte: " & Item.Content.FontFamily.ToString & ", Tamanho: " & Item.Tamanho_Fonte & "."
             End If
 
-        ElseIf Item.GetType Is GetType(IdealSoftLayoutConfiguravelItem_Borda) Then
+        ElseIf Item.GetType Is GetType(JaltaRioLayoutConfiguravelItem_Borda) Then
             NomeDescricao = "Borda"
-        ElseIf Item.GetType Is GetType(IdealSoftLayoutConfiguravelItem_Borda_Repeticao) Then
+        ElseIf Item.GetType Is GetType(JaltaRioLayoutConfiguravelItem_Borda_Repeticao) Then
             NomeDescricao = "Borda Repetição"
-        ElseIf Item.GetType Is GetType(IdealSoftLayoutConfiguravelItem_Borda_Totalizadora) Then
+        ElseIf Item.GetType Is GetType(JaltaRioLayoutConfiguravelItem_Borda_Totalizadora) Then
             NomeDescricao = "Borda Totalizadora"
-        ElseIf Item.GetType Is GetType(IdealSoftLayoutConfiguravelItem_Imagem) Then
+        ElseIf Item.GetType Is GetType(JaltaRioLayoutConfiguravelItem_Imagem) Then
             NomeDescricao = "Imagem"
         End If
 

@@ -4,7 +4,7 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Controls.Primitives
 Imports System.Windows.Input
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 Imports S9_Classe_Dados
 
 Public Class Tela_Link_Produto

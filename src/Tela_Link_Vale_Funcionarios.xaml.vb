@@ -5,7 +5,7 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Controls.Primitives
 Imports System.Windows.Input
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 
 ''' <summary>
 ''' Read-only panel for one employee cash advance, located by its Ordem when the control loads.

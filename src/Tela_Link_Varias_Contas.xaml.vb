@@ -1,9 +1,9 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports S9_Classes
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 Imports S9_Funcoes
 Public Class Tela_Link_Varias_Contas
 #Region "Variáveis"
@@ -58,7 +58,7 @@ Public Class Tela_Link_Varias_Contas
         Dim Origem As Object = e.OriginalSource
         ' The click starts inside the item template, so its source is walked up to the list item;
         ' clicks outside any item do nothing.
-        Dim Item As IdealSoftListBoxItem = Arvore_Visual.Localiza_Visual_Parent(Of IdealSoftListBoxItem)(Origem, Nothing)
+        Dim Item As JaltaRioListBoxItem = Arvore_Visual.Localiza_Visual_Parent(Of JaltaRioListBoxItem)(Origem, Nothing)
         If Item Is Nothing Then Exit Sub
 
         Dim Dados As S9_Classe_Dados.View_Financeiro_Contas_Detalhes = Item.DataContext

@@ -5,8 +5,8 @@ Imports S9_Classes
 Imports S9_Classe_Dados
 Imports System.Data.Entity
 Imports S9_Ambiente
-Imports IdealSoftControls
-Imports IdealSoftControls.Extensoes
+Imports JaltaRioControls
+Imports JaltaRioControls.Extensoes
 Imports S9_Utilitarios_Dados
 Imports S9_Utilitarios_Dados.Funcoes_Util_Dados
 
@@ -65,7 +65,7 @@ Public Class Tela_MalaDireta_Email_Selecao
 
         ' Opens a new popup only when none exists or the last one is closed, so repeated clicks
         ' never stack popups.
-        If _helpPopup Is Nothing OrElse _helpPopup.Situacao = IdealSoftPopup_Situacao.Fechado Then
+        If _helpPopup Is Nothing OrElse _helpPopup.Situacao = JaltaRioPopup_Situacao.Fechado Then
             _helpPopup = New Ajuda_Selecionar_MalaDireta_Email
             _helpPopup.Mostrar(Me, B_Ajuda_Selecionar_MalaDireta_Email, Nothing)
         End If

@@ -1,10 +1,10 @@
 Imports System.Windows
-Imports IdealSoftControls
+Imports JaltaRioControls
 ''' <summary>
 ''' Dockable label-printing screen. Its controls are declared in the XAML.
 ''' </summary>
 Public Class Tela_MalaDireta_Impressao_Etiquetas
-    Inherits IdealSoftTela_Acoplavel
+    Inherits JaltaRioTela_Acoplavel
 
     Private Sub Tela_MalaDireta_Impressao_Etiquetas_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
     End Sub

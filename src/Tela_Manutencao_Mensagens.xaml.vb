@@ -6,10 +6,10 @@ Imports System.Windows
 Imports System.Windows.Input
 Imports S9_Ambiente
 Imports S9_Funcoes
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 
 Partial Public Class Tela_Manutencao_Mensagens
-    Inherits IdealSoftControls.IdealSoftTela_Acoplavel
+    Inherits JaltaRioControls.JaltaRioTela_Acoplavel
 
 
     'Controladores

@@ -1,7 +1,7 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports S9_Ambiente
 Imports S9_Classes
 Imports S9_Classe_Dados
@@ -9,7 +9,7 @@ Imports S9_Utilitarios_Dados
 Imports S9_Funcoes
 
 Public Class Tela_Manutencao_Series
-    Inherits IdealSoftTela_Acoplavel
+    Inherits JaltaRioTela_Acoplavel
 
     Dim WithEvents _Detalhe_Prod_Serv As Detalhe_Prod_Serv
     Dim WithEvents _Detalhe_Prod_Serv_Serie As Detalhes_Sub_Tabela(Of Prod_Serv_Serie)
@@ -92,7 +92,7 @@ Public Class Tela_Manutencao_Series
         Reiniciar(False)
     End Sub
 
-    Private Sub Busca_Produto_Clicou_Lupa(sender As Object, e As IdealSoftControls.Clicou_LupaEventArgs) Handles Busca_Produto.Clicou_Lupa
+    Private Sub Busca_Produto_Clicou_Lupa(sender As Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles Busca_Produto.Clicou_Lupa
 
         ' Both the standard and the advanced filter sets are limited to series products before the
         ' search opens, so the search lists only series items.
@@ -139,14 +139,14 @@ Public Class Tela_Manutencao_Series
                                                           ' height animation's callback, and its height in the
                                                           ' width animation's callback.
                                                           Elemento.Height = CDbl(Altura)
-                                                          If TypeOf Janela Is IdealSoftJanela_Host Then
+                                                          If TypeOf Janela Is JaltaRioJanela_Host Then
                                                               Janela.Width = CDbl(Largura)
                                                           End If
                                                       End Sub, False)
                                         Animar_Largura(Elemento, CInt(Elemento.ActualWidth), CInt(Largura), Nothing, 100, 0,
                                                        Sub()
                                                            Elemento.Width = CDbl(Largura)
-                                                           If TypeOf Janela Is IdealSoftJanela_Host Then
+                                                           If TypeOf Janela Is JaltaRioJanela_Host Then
                                                                Janela.Height = CDbl(Altura)
                                                            End If
                                                        End Sub, False)
@@ -200,7 +200,7 @@ Public Class Tela_Manutencao_Series
         Busca_Produto.Focus()
     End Sub
 
-    Private Sub Exibir_Detalhe_Prod_Serv_Serie(ByVal Componente As IdealSoftControls.IdealSoftTextBox)
+    Private Sub Exibir_Detalhe_Prod_Serv_Serie(ByVal Componente As JaltaRioControls.JaltaRioTextBox)
         ' A series search needs a selected product of series type. Otherwise the search stops and
         ' the error is shown on Busca_Produto.
         If String.IsNullOrEmpty(_Detalhe_Prod_Serv.Codigo) Then
@@ -209,7 +209,7 @@ Public Class Tela_Manutencao_Series
             Exit Sub
         End If
 
-        If _Detalhe_Prod_Serv.Linha_Detalhe.Tipo <> IdealSoft_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Serie) Then
+        If _Detalhe_Prod_Serv.Linha_Detalhe.Tipo <> JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Serie) Then
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", "Selecione um produto do tipo série, Favor corrigir.", Busca_Produto)
             Busca_Produto.Mensagem_Erro = "Selecione um produto do tipo série. Favor corrigir."
             Exit Sub
@@ -240,14 +240,14 @@ Public Class Tela_Manutencao_Series
                                         Animar_Altura(Elemento, CInt(Elemento.ActualHeight), CInt(Altura), Nothing, 100, 0,
                                                       Sub()
                                                           Elemento.Height = CDbl(Altura)
-                                                          If TypeOf Janela Is IdealSoftJanela_Host Then
+                                                          If TypeOf Janela Is JaltaRioJanela_Host Then
                                                               Janela.Width = CDbl(Largura)
                                                           End If
                                                       End Sub, False)
                                         Animar_Largura(Elemento, CInt(Elemento.ActualWidth), CInt(Largura), Nothing, 100, 0,
                                                        Sub()
                                                            Elemento.Width = CDbl(Largura)
-                                                           If TypeOf Janela Is IdealSoftJanela_Host Then
+                                                           If TypeOf Janela Is JaltaRioJanela_Host Then
                                                                Janela.Height = CDbl(Altura)
                                                            End If
                                                        End Sub, False)
@@ -319,7 +319,7 @@ Public Class Tela_Manutencao_Series
             End If
         End If
 
-        If _Detalhe_Prod_Serv.Linha_Detalhe.Tipo <> IdealSoft_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Serie) Then
+        If _Detalhe_Prod_Serv.Linha_Detalhe.Tipo <> JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Serie) Then
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", "Selecione um produto do tipo série. Favor corrigir.", Busca_Produto)
 
             Busca_Produto.Mensagem_Erro = "Selecione um produto do tipo série. Favor corrigir."

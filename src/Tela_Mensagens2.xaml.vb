@@ -3,24 +3,24 @@ Imports System.Windows.Controls
 Imports System.Windows.Input
 Imports S9_Classes
 Imports S9_Funcoes
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 Imports S9_Ambiente
 Imports S9_Classe_Dados
-Imports IdealSoft_Classe_Dados
+Imports JaltaRio_Classe_Dados
 Imports S9_Utilitarios_Dados
 Imports System.Windows.Controls.Primitives
 Imports System.ComponentModel
-Imports IdealSoft_Boletos.Data
+Imports JaltaRio_Boletos.Data
 Imports S9_Excecao
 Imports System.Data.Entity
-Imports IdealSoftControls
+Imports JaltaRioControls
 
 ''' <summary>
 ''' Docked screen that combines the folder tree, the contact list, the message list (_Tela_Lista)
 ''' and a docked editor (_Tela_Edicao) hosted in Grid_Host.
 ''' </summary>
 Public Class MessagesPanel
-    Inherits IdealSoftTela_Acoplavel
+    Inherits JaltaRioTela_Acoplavel
 
     Private _Tela_Gerenciador As UC_Mensagens2_Gerenciador
     Private _Tela_Edicao As MessageEditorControl
@@ -69,7 +69,7 @@ Public Class MessagesPanel
         Modulo_Animacoes.Exibir_Tela(_Tela_Espera, Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
 
         ' Monta opcao de layout default
-        CType(RadioButton_Layout_Vertical, IdealSoftRadioButton).IsChecked = True
+        CType(RadioButton_Layout_Vertical, JaltaRioRadioButton).IsChecked = True
 
         ' If the list has no height yet, the computed page size is 0 and the current
         ' Qtde_Por_Pagina is kept.
@@ -378,7 +378,7 @@ Public Class MessagesPanel
             _Tela_Edicao.Mensagem = Nothing
             _Tela_Edicao.Editando_Mensagem = False
 
-            If CType(RadioButton_Layout_Vertical, IdealSoftRadioButton).IsChecked Then
+            If CType(RadioButton_Layout_Vertical, JaltaRioRadioButton).IsChecked Then
                 ' Sets the list's column (vertical layout) or row (horizontal layout) back to
                 ' star, undoing any splitter drag.
                 Grid_Host.ColumnDefinitions(0).Width = New GridLength(1, GridUnitType.Star)

@@ -2,7 +2,7 @@ Imports System.Windows.Markup.XamlReader
 Imports System.ComponentModel
 
 Partial Public Class MyListScreen
-    Inherits IdealSoftControls.IdealSoftTela_Acoplavel
+    Inherits JaltaRioControls.JaltaRioTela_Acoplavel
 
 #Region "Inicialização Tela"
     ''' <summary>

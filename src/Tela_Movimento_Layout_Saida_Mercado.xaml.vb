@@ -3,15 +3,15 @@ Imports S9_Ambiente.Enumerador
 Imports System.ComponentModel
 Imports System.Windows.Threading
 Imports System.Media
-Imports IdealSoftControls
-Imports IdealSoft_Boletos
+Imports JaltaRioControls
+Imports JaltaRio_Boletos
 Imports Xceed.Wpf.AvalonDock.Layout
 Imports System.Windows.Markup
 Imports S9_Email
 
 <Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Public Class Tela_Movimento_Layout_Saida_Mercado
-    Inherits IdealSoftControls.IdealSoftTela_Acoplavel
+    Inherits JaltaRioControls.JaltaRioTela_Acoplavel
     Implements System.ComponentModel.INotifyPropertyChanged, ITela_Edicao_Local, ITela_Movimento, ITela_Pai_Menu_Fiscal, S9_Classes.ITEF_Envio_Nota, System.Windows.Markup.IComponentConnector
 
 #Region "Variáveis"
@@ -70,7 +70,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     ''' markup has loaded. The names here and in the markup must stay in step.
     ''' </summary>
     Friend WithEvents Grid_Conteudo As System.Windows.Controls.Grid
-    Friend WithEvents TextBox_Prazo_Maximo_Reserva As IdealSoftControls.IdealSoftTextBoxNumerico
+    Friend WithEvents TextBox_Prazo_Maximo_Reserva As JaltaRioControls.JaltaRioTextBoxNumerico
     Friend WithEvents Grid_Conteudo_Reservas As System.Windows.Controls.Grid
     Friend WithEvents Borda_Seta_Reservas_Abertas As System.Windows.Controls.Border
     Friend WithEvents Grid_Conteudo_Encomendas As System.Windows.Controls.Grid
@@ -79,10 +79,10 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     Friend WithEvents Borda_Seta_Contas_Atrasadas As System.Windows.Controls.Border
     Friend WithEvents Grid_Conteudo_Limite_Credito As System.Windows.Controls.Grid
     Friend WithEvents Borda_Seta_Limite_Credito As System.Windows.Controls.Border
-    Friend WithEvents Button_Troca_Cli_For As IdealSoftControls.IdealSoftButton
-    Friend WithEvents B_Minimizar_Tela As IdealSoftControls.IdealSoftButton
-    Friend WithEvents B_Maximizar_Tela As IdealSoftControls.IdealSoftButton
-    Friend WithEvents Combo_Outras_Opcoes As IdealSoftControls.IdealSoftComboBox
+    Friend WithEvents Button_Troca_Cli_For As JaltaRioControls.JaltaRioButton
+    Friend WithEvents B_Minimizar_Tela As JaltaRioControls.JaltaRioButton
+    Friend WithEvents B_Maximizar_Tela As JaltaRioControls.JaltaRioButton
+    Friend WithEvents Combo_Outras_Opcoes As JaltaRioControls.JaltaRioComboBox
     Friend WithEvents Sincronizar_Base_Online As System.Windows.Controls.Border
     Friend WithEvents Item_Lancar_Componente_Industria As System.Windows.Controls.ComboBoxItem
     Friend WithEvents Lancar_Componente_Industria As System.Windows.Controls.Border
@@ -108,39 +108,39 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     Friend WithEvents Desefetivar_Movimento As System.Windows.Controls.Border
     Friend WithEvents Item_Carne_Cod_Barras As System.Windows.Controls.ComboBoxItem
     Friend WithEvents Carne_Cod_Barras As System.Windows.Controls.Border
-    Friend WithEvents Item_Copiar_Saida As IdealSoftControls.IdealSoftComboBoxItem
+    Friend WithEvents Item_Copiar_Saida As JaltaRioControls.JaltaRioComboBoxItem
     Friend WithEvents B_Copia_Saida As System.Windows.Controls.Border
     Friend WithEvents Item_Orcamento As System.Windows.Controls.ComboBoxItem
     Friend WithEvents Border_Mais_Info_orcamento As System.Windows.Controls.Border
-    Friend WithEvents Item_Transforma_Orcamento_Saida As IdealSoftControls.IdealSoftMenuItem
+    Friend WithEvents Item_Transforma_Orcamento_Saida As JaltaRioControls.JaltaRioMenuItem
     Friend WithEvents Transforma_Orcamento_Saida As System.Windows.Controls.TextBlock
-    Friend WithEvents Item_Mantem_Orcamento_Cria_Venda As IdealSoftControls.IdealSoftMenuItem
+    Friend WithEvents Item_Mantem_Orcamento_Cria_Venda As JaltaRioControls.JaltaRioMenuItem
     Friend WithEvents Mantem_Orcamento_Cria_Venda As System.Windows.Controls.TextBlock
     Friend WithEvents Item_Transferencia As System.Windows.Controls.ComboBoxItem
     Friend WithEvents Border_Mais_Info_transf As System.Windows.Controls.Border
-    Friend WithEvents Item_Gerar_Arquivo_Transferencia As IdealSoftControls.IdealSoftMenuItem
+    Friend WithEvents Item_Gerar_Arquivo_Transferencia As JaltaRioControls.JaltaRioMenuItem
     Friend WithEvents Gerar_Arquivo_Transferencia As System.Windows.Controls.TextBlock
-    Friend WithEvents Item_Importar_Itens_Transferencia As IdealSoftControls.IdealSoftMenuItem
+    Friend WithEvents Item_Importar_Itens_Transferencia As JaltaRioControls.JaltaRioMenuItem
     Friend WithEvents Importar_Itens_Transferencia As System.Windows.Controls.TextBlock
     Friend WithEvents Item_Caixa As System.Windows.Controls.ComboBoxItem
-    Friend WithEvents Menu As IdealSoftControls.IdealSoftMenuItem
+    Friend WithEvents Menu As JaltaRioControls.JaltaRioMenuItem
     Friend WithEvents Border_Mais_Info As System.Windows.Controls.Border
-    Friend WithEvents Item_Sangria As IdealSoftControls.IdealSoftMenuItem
+    Friend WithEvents Item_Sangria As JaltaRioControls.JaltaRioMenuItem
     Friend WithEvents Sangria As System.Windows.Controls.TextBlock
-    Friend WithEvents Item_Fechar_Dia As IdealSoftControls.IdealSoftMenuItem
+    Friend WithEvents Item_Fechar_Dia As JaltaRioControls.JaltaRioMenuItem
     Friend WithEvents Grupo_Prod_Serv As System.Windows.Controls.ComboBoxItem
     Friend WithEvents Border_Mais_Info_Prod_Serv As System.Windows.Controls.Border
-    Friend WithEvents Item_Lancar_Serie As IdealSoftControls.IdealSoftMenuItem
+    Friend WithEvents Item_Lancar_Serie As JaltaRioControls.JaltaRioMenuItem
     Friend WithEvents Lancar_Serie As System.Windows.Controls.TextBlock
-    Friend WithEvents Item_Lancar_Lote As IdealSoftControls.IdealSoftMenuItem
+    Friend WithEvents Item_Lancar_Lote As JaltaRioControls.JaltaRioMenuItem
     Friend WithEvents Lancar_Lote As System.Windows.Controls.TextBlock
-    Friend WithEvents Item_Importar_Itens As IdealSoftControls.IdealSoftMenuItem
+    Friend WithEvents Item_Importar_Itens As JaltaRioControls.JaltaRioMenuItem
     Friend WithEvents B_Importar_Itens As System.Windows.Controls.TextBlock
-    Friend WithEvents Item_Importar_Itens_OS As IdealSoftControls.IdealSoftMenuItem
+    Friend WithEvents Item_Importar_Itens_OS As JaltaRioControls.JaltaRioMenuItem
     Friend WithEvents Importar_Itens_OS As System.Windows.Controls.TextBlock
     Friend WithEvents Item_Atalhos_Troca As System.Windows.Controls.ComboBoxItem
     Friend WithEvents Atalhos_Troca As System.Windows.Controls.Border
-    Friend WithEvents Combo_NFe As IdealSoftControls.IdealSoftComboBox
+    Friend WithEvents Combo_NFe As JaltaRioControls.JaltaRioComboBox
     Friend WithEvents B_NFe As System.Windows.Controls.Border
 
 #End Region

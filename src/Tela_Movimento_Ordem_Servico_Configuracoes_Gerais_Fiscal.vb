@@ -1,5 +1,5 @@
 Imports System.Windows
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports S9_Ambiente
 Imports S9_Funcoes
 

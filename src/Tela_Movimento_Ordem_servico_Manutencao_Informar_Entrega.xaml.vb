@@ -18,7 +18,7 @@ Public Class Tela_Movimento_Ordem_Servico_Manutencao_Informar_Entrega
     ''' Opens the employee lookup through Detalhe_Funcionario_Entrega, starting from the text typed
     ''' in the field; Cancel resets that detail's key to 0.
     ''' </summary>
-    Private Sub Funcionario_Entrega_Busca_Clicou_Lupa(sender As Object, e As IdealSoftControls.Clicou_LupaEventArgs) Handles Funcionario_Entrega_Busca.Clicou_Lupa
+    Private Sub Funcionario_Entrega_Busca_Clicou_Lupa(sender As Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles Funcionario_Entrega_Busca.Clicou_Lupa
         Dim Tel = DirectCast(Tela_Pai.Controlador, Classe_Saida_Tela_Ordem_Servico)
         Tel.Controlador_Movimento_Ordem_Servico.Detalhe_Funcionario_Entrega.Selecionar(Tela_Pai.Tela_Raiz,
                                                                                         Tela_Pai.Tela_Em_Si,

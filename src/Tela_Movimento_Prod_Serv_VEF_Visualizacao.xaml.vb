@@ -7,10 +7,10 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
 Imports Xceed.Wpf.DataGrid
-Imports IdealSoftControls
+Imports JaltaRioControls
 
 Public Class Tela_Movimento_Prod_Serv_VEF_Visualizacao
-    Inherits IdealSoftTela_Acoplavel
+    Inherits JaltaRioTela_Acoplavel
 
     ''' <summary>
     ''' Passed to the help lookup when F1 is pressed.
@@ -188,9 +188,9 @@ Public Class Tela_Movimento_Prod_Serv_VEF_Visualizacao
         'Tratamento de colunas relacionadas
         Dim col As Object = e.Coluna
 
-        If TypeOf col Is IdealSoftDataGridColuna_Template Then
+        If TypeOf col Is JaltaRioDataGridColuna_Template Then
 
-            Dim coluna As IdealSoftDataGridColuna_Template = DirectCast(col, IdealSoftDataGridColuna_Template)
+            Dim coluna As JaltaRioDataGridColuna_Template = DirectCast(col, JaltaRioDataGridColuna_Template)
 
             Select Case coluna.Header
 

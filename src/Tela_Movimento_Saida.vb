@@ -4,8 +4,8 @@ Imports S9_Classes.TEF_Envio_Transacao
 Imports System.Windows.Threading
 Imports S9_Classes
 Imports S9_Controles
-Imports IdealSoft_Funcoes
-Imports IdealSoftControls
+Imports JaltaRio_Funcoes
+Imports JaltaRioControls
 
 Partial Public Class Tela_Movimento_Saida
     Inherits MovementScreenBase

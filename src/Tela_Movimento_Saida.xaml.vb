@@ -1,5 +1,5 @@
 Imports S9_Classes
-Imports IdealSoft_Classe_Dados
+Imports JaltaRio_Classe_Dados
 Imports S9_Classe_Dados
 Imports TXTextControl
 Imports System.ComponentModel.DataAnnotations
@@ -371,7 +371,7 @@ Partial Public Class Tela_Movimento_Saida
         Dim Avista = True
         Dim Pode_Fazer_Conta As Boolean
         Pode_Fazer_Conta = Controlador_Movimento.Controlador_Cli_For.Linha.Tem_Conta
-        Dim Cond_Pagto = CStr(IdealSoft_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Saida.Condicional_de_Saída)) 'DEVE SER EQUIVALENTE A OPERAÇÃO DE CONDICINAL.
+        Dim Cond_Pagto = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Saida.Condicional_de_Saída)) 'DEVE SER EQUIVALENTE A OPERAÇÃO DE CONDICINAL.
 
         With Tela.Controlador.Configuracoes
             .Permite_Vale = Controlador_Movimento.Configuracoes_Movimento.TIPOS_RECEBIMENTO_POSSIVEIS_VALE
@@ -395,8 +395,8 @@ Partial Public Class Tela_Movimento_Saida
             .Parcelamento_Permite_Alterar_Tipo_Parcelamento = Controlador_Movimento.Configuracoes_Movimento.PARCELAMENTO_PERMITE_ALTERAR_TIPO_PARCELAMENTO
             .Parcelamento_Permite_Alterar_Intervalo = Controlador_Movimento.Configuracoes_Movimento.PARCELAMENTO_PERMITE_ALTERAR_INTERVALO_PADRAO
             .Parcelamento_Prazo = CInt(Controlador_Movimento.Configuracoes_Movimento.PARCELAMENTO_PRAZO_PADRAO)
-            .Parcelamento_Tipo_Intervalo = IdealSoft_Funcoes.Ex_Enumeradores.Ler_Item(Of S9_Ambiente.Enumerador.Financeiro.Unidade_Medida_Intervalo, String)(Controlador_Movimento.Configuracoes_Movimento.PARCELAMENTO_TIPO_INTERVALO, False)
-            .Parcelamento_Tipo_Parcelamento = IdealSoft_Funcoes.Ex_Enumeradores.Ler_Item(Of S9_Ambiente.Enumerador.Financeiro.Tipos_Conta, String)(Controlador_Movimento.Configuracoes_Movimento.PARCELAMENTO_TIPO_PARCELAMENTO, False)
+            .Parcelamento_Tipo_Intervalo = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Item(Of S9_Ambiente.Enumerador.Financeiro.Unidade_Medida_Intervalo, String)(Controlador_Movimento.Configuracoes_Movimento.PARCELAMENTO_TIPO_INTERVALO, False)
+            .Parcelamento_Tipo_Parcelamento = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Item(Of S9_Ambiente.Enumerador.Financeiro.Tipos_Conta, String)(Controlador_Movimento.Configuracoes_Movimento.PARCELAMENTO_TIPO_PARCELAMENTO, False)
             ' A configured maximum of 0 is treated as 1 instalment, so cards are never left with
             ' zero instalments.
             .Cartoes_Maxima_Parcelas = If(Controlador_Movimento.Configuracoes_Movimento.QTDE_MAX_PARCELAS_CARTAO_CREDITO <> 0, Controlador_Movimento.Configuracoes_Movimento.QTDE_MAX_PARCELAS_CARTAO_CREDITO, 1)
@@ -405,7 +405,7 @@ Partial Public Class Tela_Movimento_Saida
             .Cheques_Maxima_Dias = Controlador_Movimento.Configuracoes_Movimento.CHEQUES_PRAZO_MAXIMO_DIAS
             .Cheques_Permite_Alterar_Intervalo = Controlador_Movimento.Configuracoes_Movimento.CHEQUES_PERMITE_ALTERAR_INTERVALO_PADRAO
             .Cheques_Prazo = Controlador_Movimento.Configuracoes_Movimento.CHEQUES_PRAZO_PADRAO
-            .Cheques_Tipo_Intervalo = IdealSoft_Funcoes.Ex_Enumeradores.Ler_Item(Of S9_Ambiente.Enumerador.Financeiro.Unidade_Medida_Intervalo, String)(Controlador_Movimento.Configuracoes_Movimento.CHEQUES_TIPO_INTERVALO, False)
+            .Cheques_Tipo_Intervalo = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Item(Of S9_Ambiente.Enumerador.Financeiro.Unidade_Medida_Intervalo, String)(Controlador_Movimento.Configuracoes_Movimento.CHEQUES_TIPO_INTERVALO, False)
             ' Change-to-credit, the change restriction and loyalty points all require
             ' Habilita_Corporate as well as their own setting.
             .Pergunta_Se_Troco_Transforma_Em_Credito = S9_Ambiente.Ambiente.Seguranca.Habilita_Corporate = True AndAlso Controlador_Movimento.Configuracoes_Movimento.PERGUNTA_TRANSFROMAR_TROCO_EM_CREDITO

@@ -1,9 +1,9 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Data
-Imports IdealSoft_Boletos
-Imports IdealSoft_Classe_Dados
-Imports IdealSoftControls
+Imports JaltaRio_Boletos
+Imports JaltaRio_Classe_Dados
+Imports JaltaRioControls
 Imports S9_Ambiente.Ambiente
 Imports S9_Ambiente.Enumerador
 Imports S9_Ambiente.Enumerador.Movimento

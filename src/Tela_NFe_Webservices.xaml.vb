@@ -5,7 +5,7 @@ Imports S9_Ambiente.Enumerador.Movimento
 Imports S9_Funcoes
 
 Public Class Tela_NFe_WebServices
-    Inherits IdealSoftControls.IdealSoftTela_Acoplavel
+    Inherits JaltaRioControls.JaltaRioTela_Acoplavel
 
 #Region " COMPONENTES "
     ''' <summary>
@@ -83,7 +83,7 @@ Public Class Tela_NFe_WebServices
     End Sub
 
 #Region "BOTOES DE CONTROLE DE TELAS"
-    Private Sub B_Gravar_Valida_Gravacao(sender As Object, e As IdealSoftControls.Valida_GravacaoEventArgs) Handles B_Gravar.Valida_Gravacao
+    Private Sub B_Gravar_Valida_Gravacao(sender As Object, e As JaltaRioControls.Valida_GravacaoEventArgs) Handles B_Gravar.Valida_Gravacao
         ' Moving focus onto the button first takes it off any text field still being edited.
         Me.B_Gravar.Focus()
 
@@ -117,7 +117,7 @@ Public Class Tela_NFe_WebServices
 #End Region
 
 #Region "BOTOES NA TELA DE CONTROLE"
-    Private Sub Botoes_Controle_Tela_Antes_Fechar(sender As Object, e As IdealSoftControls.ControleTelaEventArgs) Handles Botoes_Controle_Tela.Antes_Fechar
+    Private Sub Botoes_Controle_Tela_Antes_Fechar(sender As Object, e As JaltaRioControls.ControleTelaEventArgs) Handles Botoes_Controle_Tela.Antes_Fechar
         Me.B_Gravar.Focus()
         ' Closing is cancelled unless the user confirms discarding the unsaved changes.
         e.Cancelar = Not Me._DChecker.Confirma_Cancelar_Alteracoes(Me.B_Gravar, "Existem alterações não gravadas. Deseja sair assim mesmo?", False)

@@ -1,6 +1,6 @@
 Imports System.Windows
 Imports System.Windows.Controls
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 
 Public Class Tela_Operacoes_Entrada_Busca_Filtro_Fiscal
     Inherits Tela_Operacoes_Entrada_Busca_Filtro
@@ -14,8 +14,8 @@ Public Class Tela_Operacoes_Entrada_Busca_Filtro_Fiscal
 
         ' Only checkboxes in the first StackPanel found under Stack_Operacoes are visited.
         For Each Checkbox As Object In Arvore_Logica.Localiza_Logical_Child(Of StackPanel)(Me.Stack_Operacoes, Nothing).Children
-            If TypeOf Checkbox Is IdealSoftControls.IdealSoftCheckBox Then
-                Dim Tipo_Operacao As IdealSoftControls.IdealSoftCheckBox = Checkbox
+            If TypeOf Checkbox Is JaltaRioControls.JaltaRioCheckBox Then
+                Dim Tipo_Operacao As JaltaRioControls.JaltaRioCheckBox = Checkbox
 
                 Select Case CType(Tipo_Operacao, Control).Name
                     Case "Compra", "Ajuste", "Devolucao"

@@ -1,5 +1,5 @@
 Imports System.Windows
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 
 Public Class Tela_Operacoes_Fiscal
     Inherits Tela_Operacoes

@@ -1,6 +1,6 @@
 Imports System.Windows
 Imports System.Windows.Controls
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 
 Public Class Tela_Operacoes_Saida_Busca_Filtro_Fiscal
     Inherits Tela_Operacoes_Saida_Busca_Filtro
@@ -13,8 +13,8 @@ Public Class Tela_Operacoes_Saida_Busca_Filtro_Fiscal
         MyBase.Inicializa_Grid_Tipos_Operacoes()
 
         For Each Checkbox As Object In Arvore_Logica.Localiza_Logical_Child(Of StackPanel)(Me.Stack_Tipos, Nothing).Children
-            If TypeOf Checkbox Is IdealSoftControls.IdealSoftCheckBox Then
-                Dim Tipo_Operacao As IdealSoftControls.IdealSoftCheckBox = Checkbox
+            If TypeOf Checkbox Is JaltaRioControls.JaltaRioCheckBox Then
+                Dim Tipo_Operacao As JaltaRioControls.JaltaRioCheckBox = Checkbox
 
                 Select Case CType(Tipo_Operacao, Control).Name
                     Case "Tipo_Operacao_Venda", "Tipo_Operacao_Pre_Venda", "Tipo_Operacao_DAV", "Tipo_Operacao_DAV_OS", "Tipo_Operacao_Venda_Produtos_Consignados"

@@ -1,12 +1,12 @@
 Partial Public Class Tela_Plano_Contas_Nivel1_Basico
-    Inherits IdealSoftControls.IdealSoftTela_Acoplavel
+    Inherits JaltaRioControls.JaltaRioTela_Acoplavel
     Implements Global.System.Windows.Markup.IComponentConnector
 
     Friend WithEvents Tela_Raiz As Global.System.Windows.Controls.Grid
 
     Friend WithEvents Tela_Em_Si As Global.System.Windows.Controls.Grid
 
-    Friend WithEvents Botoes_Controle_Tela As Global.IdealSoftControls.IdealSoftCabecalho
+    Friend WithEvents Botoes_Controle_Tela As Global.JaltaRioControls.JaltaRioCabecalho
 
     Friend WithEvents Texto_Cabecalho As Global.System.Windows.Controls.StackPanel
 
@@ -18,13 +18,13 @@ Partial Public Class Tela_Plano_Contas_Nivel1_Basico
 
     Friend WithEvents Grid_Dados As Global.System.Windows.Controls.Grid
 
-    Friend WithEvents Codigo As Global.IdealSoftControls.IdealSoftTextBox
+    Friend WithEvents Codigo As Global.JaltaRioControls.JaltaRioTextBox
 
-    Friend WithEvents Nome As Global.IdealSoftControls.IdealSoftTextBox
+    Friend WithEvents Nome As Global.JaltaRioControls.JaltaRioTextBox
 
-    Friend WithEvents Receita As Global.IdealSoftControls.IdealSoftRadioButton
+    Friend WithEvents Receita As Global.JaltaRioControls.JaltaRioRadioButton
 
-    Friend WithEvents Despesa As Global.IdealSoftControls.IdealSoftRadioButton
+    Friend WithEvents Despesa As Global.JaltaRioControls.JaltaRioRadioButton
 
     Friend WithEvents Grid_Abas As Global.System.Windows.Controls.Grid
 
@@ -38,9 +38,9 @@ Partial Public Class Tela_Plano_Contas_Nivel1_Basico
 
     Friend WithEvents Grid_Expander_Cadastros As Global.System.Windows.Controls.Grid
 
-    Friend WithEvents Expander_Cadastrados As Global.IdealSoftControls.IdealSoftExpander
+    Friend WithEvents Expander_Cadastrados As Global.JaltaRioControls.JaltaRioExpander
 
-    Friend WithEvents Filtro As Global.IdealSoftControls.IdealSoftTextBox
+    Friend WithEvents Filtro As Global.JaltaRioControls.JaltaRioTextBox
 
     Friend WithEvents Borda_SubMenu As Global.System.Windows.Controls.Border
 
@@ -48,13 +48,13 @@ Partial Public Class Tela_Plano_Contas_Nivel1_Basico
 
     Friend WithEvents Grid_Pesquisa As Global.System.Windows.Controls.Grid
 
-    Friend WithEvents Lista_Cadastrados As Global.IdealSoftControls.IdealSoftDataGrid
+    Friend WithEvents Lista_Cadastrados As Global.JaltaRioControls.JaltaRioDataGrid
 
-    Friend WithEvents B_Gravar As Global.IdealSoftControls.IdealSoftButton_Gravar
+    Friend WithEvents B_Gravar As Global.JaltaRioControls.JaltaRioButton_Gravar
 
-    Friend WithEvents B_Novo As Global.IdealSoftControls.IdealSoftButton
+    Friend WithEvents B_Novo As Global.JaltaRioControls.JaltaRioButton
 
-    Friend WithEvents B_Apagar As Global.IdealSoftControls.IdealSoftButton
+    Friend WithEvents B_Apagar As Global.JaltaRioControls.JaltaRioButton
 
     Friend WithEvents Total_Geral As Global.System.Windows.Controls.TextBlock
 
@@ -96,7 +96,7 @@ Partial Public Class Tela_Plano_Contas_Nivel1_Basico
             Return
         End If
         If (connectionId = 3) Then
-            Me.Botoes_Controle_Tela = CType(target, Global.IdealSoftControls.IdealSoftCabecalho)
+            Me.Botoes_Controle_Tela = CType(target, Global.JaltaRioControls.JaltaRioCabecalho)
             Return
         End If
         If (connectionId = 4) Then
@@ -120,19 +120,19 @@ Partial Public Class Tela_Plano_Contas_Nivel1_Basico
             Return
         End If
         If (connectionId = 9) Then
-            Me.Codigo = CType(target, Global.IdealSoftControls.IdealSoftTextBox)
+            Me.Codigo = CType(target, Global.JaltaRioControls.JaltaRioTextBox)
             Return
         End If
         If (connectionId = 10) Then
-            Me.Nome = CType(target, Global.IdealSoftControls.IdealSoftTextBox)
+            Me.Nome = CType(target, Global.JaltaRioControls.JaltaRioTextBox)
             Return
         End If
         If (connectionId = 11) Then
-            Me.Receita = CType(target, Global.IdealSoftControls.IdealSoftRadioButton)
+            Me.Receita = CType(target, Global.JaltaRioControls.JaltaRioRadioButton)
             Return
         End If
         If (connectionId = 12) Then
-            Me.Despesa = CType(target, Global.IdealSoftControls.IdealSoftRadioButton)
+            Me.Despesa = CType(target, Global.JaltaRioControls.JaltaRioRadioButton)
             Return
         End If
         If (connectionId = 13) Then
@@ -160,11 +160,11 @@ Partial Public Class Tela_Plano_Contas_Nivel1_Basico
             Return
         End If
         If (connectionId = 19) Then
-            Me.Expander_Cadastrados = CType(target, Global.IdealSoftControls.IdealSoftExpander)
+            Me.Expander_Cadastrados = CType(target, Global.JaltaRioControls.JaltaRioExpander)
             Return
         End If
         If (connectionId = 20) Then
-            Me.Filtro = CType(target, Global.IdealSoftControls.IdealSoftTextBox)
+            Me.Filtro = CType(target, Global.JaltaRioControls.JaltaRioTextBox)
             Return
         End If
         If (connectionId = 21) Then
@@ -180,19 +180,19 @@ Partial Public Class Tela_Plano_Contas_Nivel1_Basico
             Return
         End If
         If (connectionId = 24) Then
-            Me.Lista_Cadastrados = CType(target, Global.IdealSoftControls.IdealSoftDataGrid)
+            Me.Lista_Cadastrados = CType(target, Global.JaltaRioControls.JaltaRioDataGrid)
             Return
         End If
         If (connectionId = 25) Then
-            Me.B_Gravar = CType(target, Global.IdealSoftControls.IdealSoftButton_Gravar)
+            Me.B_Gravar = CType(target, Global.JaltaRioControls.JaltaRioButton_Gravar)
             Return
         End If
         If (connectionId = 26) Then
-            Me.B_Novo = CType(target, Global.IdealSoftControls.IdealSoftButton)
+            Me.B_Novo = CType(target, Global.JaltaRioControls.JaltaRioButton)
             Return
         End If
         If (connectionId = 27) Then
-            Me.B_Apagar = CType(target, Global.IdealSoftControls.IdealSoftButton)
+            Me.B_Apagar = CType(target, Global.JaltaRioControls.JaltaRioButton)
             Return
         End If
         If (connectionId = 28) Then

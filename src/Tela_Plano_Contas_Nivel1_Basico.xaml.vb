@@ -2,10 +2,10 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
 Imports System.Windows.Media.Animation
-Imports IdealSoft_Classe_Dados
-Imports IdealSoft_Classe_Dados.Excecoes
-Imports IdealSoft_Funcoes
-Imports IdealSoftControls
+Imports JaltaRio_Classe_Dados
+Imports JaltaRio_Classe_Dados.Excecoes
+Imports JaltaRio_Funcoes
+Imports JaltaRioControls
 Imports S9_Ambiente
 Imports S9_Classe_Dados
 Imports S9_Classe_Dados.Util.Log
@@ -17,7 +17,7 @@ Imports S9_Funcoes.Seguranca
 Imports S9_Utilitarios_Dados
 
 Public Class Tela_Plano_Contas_Nivel1_Basico
-    Inherits IdealSoftControls.IdealSoftTela_Acoplavel
+    Inherits JaltaRioControls.JaltaRioTela_Acoplavel
 
     ''' <summary>
     ''' Identifies this screen to the help file and to the log.

@@ -5,7 +5,7 @@ Imports S9_Classe_Dados
 Imports S9_Classes
 Imports S9_Ambiente
 Imports S9_Utilitarios_Dados.Funcoes_Util_Dados
-Imports IdealSoftControls
+Imports JaltaRioControls
 
 Partial Public Class Tela_ProdServ
     Inherits System.Windows.Controls.UserControl
@@ -264,7 +264,7 @@ Partial Public Class Tela_ProdServ
             Slider_Menu.Retorna_Item(Of ProductImagesTab)(Nothing).IsEnabled = Not _Servico
 
             'Volta primeira aba caso esteja desabilitada.
-            If Not Slider_Menu.SelectedItem Is Nothing AndAlso Not CType(Slider_Menu.SelectedItem, IdealSoftControls.IdealSoftSliderItem).IsEnabled Then Slider_Menu.Seleciona_Primeiro_Disponivel()
+            If Not Slider_Menu.SelectedItem Is Nothing AndAlso Not CType(Slider_Menu.SelectedItem, JaltaRioControls.JaltaRioSliderItem).IsEnabled Then Slider_Menu.Seleciona_Primeiro_Disponivel()
 
 
         End If

@@ -1,6 +1,6 @@
 Imports System.Windows
 Imports System.Windows.Controls
-Imports IdealSoftControls
+Imports JaltaRioControls
 
 Imports S9_Ambiente
 Imports S9_Funcoes

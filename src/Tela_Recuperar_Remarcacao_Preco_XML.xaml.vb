@@ -1,8 +1,8 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports IdealSoft_Funcoes.Visibilidade
-Imports IdealSoftControls
+Imports JaltaRio_Funcoes.Visibilidade
+Imports JaltaRioControls
 Imports S9_Classe_Dados
 Imports S9_Funcoes
 Imports S9_Classe_Dados.Util.Log
@@ -13,7 +13,7 @@ Imports S9_Ambiente
 Imports S9_Ambiente.Enumerador
 
 Public Class Tela_Recuperar_Remarcacao_Preco_XML
-    Inherits IdealSoftTela_Acoplavel
+    Inherits JaltaRioTela_Acoplavel
 
     'Variável para armazenar o enumerador do controle na tela de log
     Private _Tela_Enum As Tela_Origem_Logs = Tela_Origem_Logs.Tela_Recuperar_Remarcacao_Preco_XML
@@ -147,7 +147,7 @@ Public Class Tela_Recuperar_Remarcacao_Preco_XML
     Private _Ajuda_Importar_XML_Remarcacao_Preco As Ajuda_Importar_Xml_Preco_Remarcacao
     Private Sub B_Ajuda_Remarcacao_Preco_MouseDown(sender As Object, e As MouseButtonEventArgs) Handles B_Ajuda_Remarcacao_Preco.MouseDown
 
-        If _Ajuda_Importar_XML_Remarcacao_Preco Is Nothing OrElse _Ajuda_Importar_XML_Remarcacao_Preco.Situacao = IdealSoftPopup_Situacao.Fechado Then
+        If _Ajuda_Importar_XML_Remarcacao_Preco Is Nothing OrElse _Ajuda_Importar_XML_Remarcacao_Preco.Situacao = JaltaRioPopup_Situacao.Fechado Then
 
             _Ajuda_Importar_XML_Remarcacao_Preco = New Ajuda_Importar_Xml_Preco_Remarcacao
 

@@ -4,7 +4,7 @@ Imports System.ComponentModel
 ''' Report screen that implements INotifyPropertyChanged so bindings can observe its properties.
 ''' </summary>
 Public Class Tela_Rel_Cli_For_Normal
-    Inherits IdealSoftControls.IdealSoftTela_Acoplavel
+    Inherits JaltaRioControls.JaltaRioTela_Acoplavel
     Implements INotifyPropertyChanged
 
 #Region "Propriedades"

@@ -3,11 +3,11 @@ Imports System.Windows.Controls
 Imports S9_Classes
 Imports S9_Classe_Dados
 Imports S9_Classe_Dados.Util.Log
-Imports IdealSoft_Classe_Dados
+Imports JaltaRio_Classe_Dados
 Imports S9_Funcoes
 Imports S9_Excecao
 Imports S9_Excecao.Excecoes.Validacao
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports S9_Ambiente
 Imports S9_Utilitarios_Dados
 Imports System.Windows.Input
@@ -18,7 +18,7 @@ Imports System.Windows.Input
 ''' writes to Controlador.
 ''' </summary>
 Public Class ReceivableOverdueReportScreen
-    Inherits IdealSoftTela_Acoplavel
+    Inherits JaltaRioTela_Acoplavel
 #Region "Propriedades"
     ''' <summary>
     ''' WithEvents is required for the Handles Controlador.Pesquisa_Concluida clause below.
@@ -92,7 +92,7 @@ Public Class ReceivableOverdueReportScreen
 
     End Sub
 
-    Private Sub Controlador_Pesquisa_Concluida(sender As Object, e As IdealSoft_Classe_Dados.Pesquisa_ConcluidaEventArgs) Handles Controlador.Pesquisa_Concluida
+    Private Sub Controlador_Pesquisa_Concluida(sender As Object, e As JaltaRio_Classe_Dados.Pesquisa_ConcluidaEventArgs) Handles Controlador.Pesquisa_Concluida
 
         ' Marks the completion event as handled by this screen.
         e.Handled = True
@@ -201,7 +201,7 @@ Public Class ReceivableOverdueReportScreen
 
         ' A new popup is created only when none exists yet or the last one was closed as
         ' Fechada_Nao_Mostrar. In any other state, the click does nothing.
-        If Ajuda_Popup Is Nothing OrElse Ajuda_Popup.Situacao = IdealSoftPopup_Situacao.Fechada_Nao_Mostrar Then
+        If Ajuda_Popup Is Nothing OrElse Ajuda_Popup.Situacao = JaltaRioPopup_Situacao.Fechada_Nao_Mostrar Then
 
             Ajuda_Popup = New Ajuda_Carta_Cliente_Conta_Caderno_Margem_Superior
             Ajuda_Popup.Mostrar(Me, Me.B_Ajuda_Margem_Superior, Nothing)
@@ -351,7 +351,7 @@ Public Class ReceivableOverdueReportScreen
         Modulo_Animacoes.Animar_Altura(Tela_Raiz_Parent, CInt(Tela_Raiz_Parent.ActualHeight), CInt(Busca_CliFor.Altura_Minima), 50, 100, 0,
                                        Sub()
                                            Tela_Raiz_Parent.Height = Busca_CliFor.Altura_Minima
-                                           If TypeOf Janela_Responsavel Is IdealSoftJanela_Host Then
+                                           If TypeOf Janela_Responsavel Is JaltaRioJanela_Host Then
                                                Janela_Responsavel.Width = Busca_CliFor.Largura_Minima
                                            End If
                                        End Sub, True)
@@ -369,9 +369,9 @@ Public Class ReceivableOverdueReportScreen
                                                      Me.Cliente1,
                                                      False,
                                                      Me.Botoes_Controle_Tela.Mostrar_Chanfro, True, True, True)
-                          IdealSoft_Funcoes.Extensoes_Opacidade.Exibir(Busca_CliFor, 50, 0, Nothing, True)
+                          JaltaRio_Funcoes.Extensoes_Opacidade.Exibir(Busca_CliFor, 50, 0, Nothing, True)
                           Tela_Raiz_Parent.Width = Busca_CliFor.Largura_Minima
-                          If TypeOf Janela_Responsavel Is IdealSoftJanela_Host Then
+                          If TypeOf Janela_Responsavel Is JaltaRioJanela_Host Then
                               Janela_Responsavel.Height = Busca_CliFor.Altura_Minima
                           End If
                       End Sub, True)

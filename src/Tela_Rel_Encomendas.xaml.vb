@@ -1,10 +1,10 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 
 Public Class Tela_Rel_Encomendas
-    Inherits IdealSoftControls.IdealSoftTela_Acoplavel
+    Inherits JaltaRioControls.JaltaRioTela_Acoplavel
 
 #Region "Variaveis"
 
@@ -39,7 +39,7 @@ Public Class Tela_Rel_Encomendas
 
 #Region "Pesquisa Filial"
 
-    Private Sub Text_Filial_Clicou_Lupa(sender As Object, e As IdealSoftControls.Clicou_LupaEventArgs) Handles Text_Filial.Clicou_Lupa
+    Private Sub Text_Filial_Clicou_Lupa(sender As Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles Text_Filial.Clicou_Lupa
         Controlador.Detalhe_Filial.Selecionar(Tela_Raiz, Tela_Em_Si, "Filiais - Busca", Text_Fornecedor, Nothing, Text_Filial.Text, Nothing, Nothing, Nothing, "", Nothing, Nothing, New Thickness(10, 40, 10, 10), Nothing, False, False, S9_Ambiente.Ambiente.Estilo_Borda_Fundo_Modulos.Movimento, Nothing, 0, False, True, True, "")
     End Sub
 
@@ -49,7 +49,7 @@ Public Class Tela_Rel_Encomendas
 
     Private WithEvents _Pesquisa_Fornecedor As Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Cli_For, S9_Classe_Dados.Cli_For_Movimento, S9_Classes.Classe_Cli_For, Tela_Cli_For)
 
-    Private Sub Text_Fornecedor_Clicou_Lupa(sender As Object, e As IdealSoftControls.Clicou_LupaEventArgs) Handles Text_Fornecedor.Clicou_Lupa
+    Private Sub Text_Fornecedor_Clicou_Lupa(sender As Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles Text_Fornecedor.Clicou_Lupa
 
         ' A new panel is built on every click. Assigning it to a WithEvents field moves the
         ' Handles clauses to the new instance. The AddHandler lambda below is attached to this
@@ -91,7 +91,7 @@ Public Class Tela_Rel_Encomendas
 
         S9_Funcoes.Modulo_Animacoes.Animar_Altura(Me, Me.ActualHeight, _Pesquisa_Fornecedor.MinHeight, Nothing, Tempo, 0, Sub()
                                                                                                                                 Me.Height = _Pesquisa_Fornecedor.MinHeight
-                                                                                                                                If TypeOf Janela Is IdealSoftControls.IdealSoftJanela_Host Then
+                                                                                                                                If TypeOf Janela Is JaltaRioControls.JaltaRioJanela_Host Then
                                                                                                                                     Janela.Width = _Pesquisa_Fornecedor.MinWidth
                                                                                                                                 End If
                                                                                                                             End Sub, False)
@@ -105,7 +105,7 @@ Public Class Tela_Rel_Encomendas
                                                                                                                                _Pesquisa_Fornecedor.Abrir_Selecao(Tela_Raiz, Tela_Em_Si, Text_Cliente, Text_Fornecedor.Text, New Thickness(10, 40, 10, 10), Text_Fornecedor, False, True, True, True, True)
                                                                                                                                _Pesquisa_Fornecedor.Exibir(Tempo, 0, Nothing, True)
                                                                                                                                Me.Width = _Pesquisa_Fornecedor.MinWidth
-                                                                                                                               If TypeOf Janela Is IdealSoftControls.IdealSoftJanela_Host Then
+                                                                                                                               If TypeOf Janela Is JaltaRioControls.JaltaRioJanela_Host Then
                                                                                                                                    Janela.Height = _Pesquisa_Fornecedor.MinHeight
                                                                                                                                End If
                                                                                                                            End Sub, False)
@@ -116,7 +116,7 @@ Public Class Tela_Rel_Encomendas
 #Region "Pesquisa clientes"
 
     Private WithEvents _Pesquisa_Cliente As Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Cli_For, S9_Classe_Dados.Cli_For_Movimento, S9_Classes.Classe_Cli_For, Tela_Cli_For)
-    Private Sub Text_Cliente_Clicou_Lupa(sender As Object, e As IdealSoftControls.Clicou_LupaEventArgs) Handles Text_Cliente.Clicou_Lupa
+    Private Sub Text_Cliente_Clicou_Lupa(sender As Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles Text_Cliente.Clicou_Lupa
 
         _Pesquisa_Cliente = New Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Cli_For, S9_Classe_Dados.Cli_For_Movimento, S9_Classes.Classe_Cli_For, Tela_Cli_For)("Clientes - Busca", New String() {"Busca_Simples_CliFor", "Busca_Media_CliFor", "Busca_Completa_CliFor"}, "Estilo_Expander_Busca_Movimento", "Estilo_Borda_Externa_Movimento", "Nome", New CustomerSupplierSearchFilterView(), Nothing, Nothing, False, False, Nothing, "", "Últimos Acessados", Nothing, True, Nothing, False, S9_Ambiente.Ambiente.Versao_Shop.Todas, New S9_Classes.Classe_Cli_For(False, False), Nothing, Nothing, "", Nothing)
 
@@ -149,7 +149,7 @@ Public Class Tela_Rel_Encomendas
 
         S9_Funcoes.Modulo_Animacoes.Animar_Altura(Me, Me.ActualHeight, _Pesquisa_Cliente.MinHeight, Nothing, Tempo, 0, Sub()
                                                                                                                             Me.Height = _Pesquisa_Cliente.MinHeight
-                                                                                                                            If TypeOf Janela Is IdealSoftControls.IdealSoftJanela_Host Then
+                                                                                                                            If TypeOf Janela Is JaltaRioControls.JaltaRioJanela_Host Then
                                                                                                                                 Janela.Width = _Pesquisa_Cliente.MinWidth
                                                                                                                             End If
                                                                                                                         End Sub, False)
@@ -158,7 +158,7 @@ Public Class Tela_Rel_Encomendas
                                                                                                                            _Pesquisa_Cliente.Abrir_Selecao(Tela_Raiz, Tela_Em_Si, Text_Produto, Text_Cliente.Text, New Thickness(10, 40, 10, 10), Text_Cliente, False, True, True, True, True)
                                                                                                                            _Pesquisa_Cliente.Exibir(Tempo, 0, Nothing, True)
                                                                                                                            Me.Width = _Pesquisa_Cliente.MinWidth
-                                                                                                                           If TypeOf Janela Is IdealSoftControls.IdealSoftJanela_Host Then
+                                                                                                                           If TypeOf Janela Is JaltaRioControls.JaltaRioJanela_Host Then
                                                                                                                                Janela.Height = _Pesquisa_Cliente.MinHeight
                                                                                                                            End If
                                                                                                                        End Sub, False)
@@ -173,7 +173,7 @@ Public Class Tela_Rel_Encomendas
 S9_Classe_Dados.Prod_Serv_Busca, S9_Classes.Classe_ProdServ,
 Tela_ProdServ)
 
-    Private Sub Text_Produto_Clicou_Lupa(sender As Object, e As IdealSoftControls.Clicou_LupaEventArgs) Handles Text_Produto.Clicou_Lupa
+    Private Sub Text_Produto_Clicou_Lupa(sender As Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles Text_Produto.Clicou_Lupa
 
         _Pesquisa_Prod_Serv = New Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Prod_Serv, S9_Classe_Dados.Prod_Serv_Busca,
         S9_Classes.Classe_ProdServ, Tela_ProdServ)("Produtos - Busca", New String() {"Busca_Simples_ProdServ",
@@ -204,7 +204,7 @@ Tela_ProdServ)
         S9_Funcoes.Modulo_Animacoes.Animar_Altura(Me, Me.ActualHeight, _Pesquisa_Prod_Serv.Altura_Minima,
                                 Nothing, 100, 0, Sub()
                                                      Me.Height = _Pesquisa_Prod_Serv.Altura_Minima
-                                                     If TypeOf Janela Is IdealSoftControls.IdealSoftJanela_Host Then
+                                                     If TypeOf Janela Is JaltaRioControls.JaltaRioJanela_Host Then
                                                          Janela.Width = _Pesquisa_Prod_Serv.Largura_Minima
                                                      End If
                                                  End Sub, False)
@@ -220,7 +220,7 @@ Tela_ProdServ)
                                                                           Botoes_Controle_Tela.Mostrar_Chanfro, True, True, True)
                                         _Pesquisa_Prod_Serv.Exibir(100, 0, Nothing, True)
                                         Me.Width = _Pesquisa_Prod_Serv.Largura_Minima
-                                        If TypeOf Janela Is IdealSoftControls.IdealSoftJanela_Host Then
+                                        If TypeOf Janela Is JaltaRioControls.JaltaRioJanela_Host Then
                                             Janela.Height = _Pesquisa_Prod_Serv.Altura_Minima
                                         End If
                                     End Sub, False)
@@ -324,7 +324,7 @@ Tela_ProdServ)
         End Try
     End Sub
 
-    Private Sub Controlador_Pesquisa_Concluida(sender As Object, e As IdealSoft_Classe_Dados.Pesquisa_ConcluidaEventArgs) Handles Controlador.Pesquisa_Concluida
+    Private Sub Controlador_Pesquisa_Concluida(sender As Object, e As JaltaRio_Classe_Dados.Pesquisa_ConcluidaEventArgs) Handles Controlador.Pesquisa_Concluida
 
         ' The event is marked handled before the exception check, so it is handled on both paths.
         e.Handled = True
@@ -458,9 +458,9 @@ Tela_ProdServ)
     ''' Before docking, a host window is made non-resizable, since this screen sets its own size
     ''' through the search animations.
     ''' </summary>
-    Private Sub Botoes_Controle_Tela_Antes_Acoplar(sender As Object, e As IdealSoftControls.ControleTelaEventArgs) Handles Botoes_Controle_Tela.Antes_Acoplar
+    Private Sub Botoes_Controle_Tela_Antes_Acoplar(sender As Object, e As JaltaRioControls.ControleTelaEventArgs) Handles Botoes_Controle_Tela.Antes_Acoplar
 
-        If TypeOf Janela_Responsavel Is IdealSoftControls.IdealSoftJanela_Host Then
+        If TypeOf Janela_Responsavel Is JaltaRioControls.JaltaRioJanela_Host Then
             Janela_Responsavel.ResizeMode = ResizeMode.NoResize
         End If
     End Sub

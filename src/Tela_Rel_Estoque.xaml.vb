@@ -1,7 +1,7 @@
 Imports System.Printing
 Imports System.Windows
 Imports System.Windows.Input
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 Imports S9_Ambiente
 Imports S9_Classe_Dados
 Imports S9_Classe_Dados.Util

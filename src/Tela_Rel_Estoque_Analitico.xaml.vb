@@ -1,7 +1,7 @@
 Imports S9_Classe_Dados
 Imports S9_Classes
 Imports S9_Ambiente.Ambiente
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
@@ -10,7 +10,7 @@ Imports S9_Funcoes
 Imports S9_Utilitarios_Dados
 Imports S9_Excecao
 
-Partial Public Class Tela_Rel_Estoque_Analitico : Inherits IdealSoftTela_Acoplavel
+Partial Public Class Tela_Rel_Estoque_Analitico : Inherits JaltaRioTela_Acoplavel
 
 #Region "Variáveis"
 
@@ -98,7 +98,7 @@ Partial Public Class Tela_Rel_Estoque_Analitico : Inherits IdealSoftTela_Acoplav
         Call Animar_Altura(Tela, CInt(Tela.ActualHeight), CInt(_Pesquisa_Prod_Serv.Altura_Minima), Nothing, 100, 0,
                            Sub()
                                Tela.Height = _Pesquisa_Prod_Serv.Altura_Minima
-                               If TypeOf Janela Is IdealSoftJanela_Host Then
+                               If TypeOf Janela Is JaltaRioJanela_Host Then
                                    Janela.Width = _Pesquisa_Prod_Serv.Largura_Minima
                                End If
                            End Sub, False)
@@ -113,10 +113,10 @@ Partial Public Class Tela_Rel_Estoque_Analitico : Inherits IdealSoftTela_Acoplav
 
                                 _Pesquisa_Prod_Serv.Abrir_Selecao(Tela_Raiz, Tela_Em_Si, cbo_Tipo, Text_Produto.Text, New Thickness(30, 25, 30, 25), Text_Produto, False, Botoes_Controle_Tela.Mostrar_Chanfro, True, True, True)
 
-                                IdealSoft_Funcoes.Extensoes_Opacidade.Exibir(_Pesquisa_Prod_Serv, 100, 0, Nothing, True)
+                                JaltaRio_Funcoes.Extensoes_Opacidade.Exibir(_Pesquisa_Prod_Serv, 100, 0, Nothing, True)
 
                                 Tela.Width = _Pesquisa_Prod_Serv.Largura_Minima
-                                If TypeOf Janela Is IdealSoftJanela_Host Then
+                                If TypeOf Janela Is JaltaRioJanela_Host Then
                                     Janela.Height = _Pesquisa_Prod_Serv.Altura_Minima
                                 End If
                             End Sub, False)
@@ -210,7 +210,7 @@ Partial Public Class Tela_Rel_Estoque_Analitico : Inherits IdealSoftTela_Acoplav
                     Call Animar_Altura(Tela, CInt(Tela.ActualHeight), CInt(Altura), Nothing, 100, 0,
                                        Sub()
                                            Tela.Height = CDbl(Altura)
-                                           If TypeOf Janela Is IdealSoftJanela_Host Then
+                                           If TypeOf Janela Is JaltaRioJanela_Host Then
                                                Janela.Width = CDbl(Largura)
                                            End If
                                        End Sub, False)
@@ -218,7 +218,7 @@ Partial Public Class Tela_Rel_Estoque_Analitico : Inherits IdealSoftTela_Acoplav
                     Call Animar_Largura(Tela, CInt(Tela.ActualWidth), CInt(Largura), Nothing, 100, 0,
                                         Sub()
                                             Tela.Width = CDbl(Largura)
-                                            If TypeOf Janela Is IdealSoftJanela_Host Then
+                                            If TypeOf Janela Is JaltaRioJanela_Host Then
                                                 Janela.Height = CDbl(Altura)
                                             End If
                                         End Sub, False)
@@ -255,7 +255,7 @@ Partial Public Class Tela_Rel_Estoque_Analitico : Inherits IdealSoftTela_Acoplav
             Call S9_Classe_Dados.Util.Log.Log.Escrever(
                 S9_Classe_Dados.Util.Log.Enum.Modulo.Relatorios,
                 S9_Classe_Dados.Util.Log.Enum.Telas.Relatorio_Estoque_Analitico,
-                S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimiu_Relatorio, "Imprimiu relatório - " & IdealSoft_Funcoes.Ex_Enumeradores.Ler_Nome(Controlador.Tipo_Relatorio))
+                S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimiu_Relatorio, "Imprimiu relatório - " & JaltaRio_Funcoes.Ex_Enumeradores.Ler_Nome(Controlador.Tipo_Relatorio))
 
         Catch Excecao_CampoObrigatorioBranco As Excecoes.Validacao.Campo_Obrigatorio_Branco
 

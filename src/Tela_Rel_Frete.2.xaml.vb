@@ -4,7 +4,7 @@ Imports System.ComponentModel
 ''' Report screen that implements INotifyPropertyChanged so bindings can observe its properties.
 ''' </summary>
 Public Class Tela_Rel_Frete
-    Inherits IdealSoftControls.IdealSoftTela_Acoplavel
+    Inherits JaltaRioControls.JaltaRioTela_Acoplavel
     Implements INotifyPropertyChanged
 
     Public Event PropertyChanged(sender As Object, e As PropertyChangedEventArgs) Implements INotifyPropertyChanged.PropertyChanged

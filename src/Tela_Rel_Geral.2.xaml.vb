@@ -4,7 +4,7 @@ Imports System.ComponentModel
 ''' Report screen that raises PropertyChanged so bindings can observe its properties.
 ''' </summary>
 Public Class Tela_Rel_Geral
-    Inherits IdealSoftTela_Acoplavel
+    Inherits JaltaRioTela_Acoplavel
     Implements INotifyPropertyChanged
 
     Public Event PropertyChanged As System.ComponentModel.PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged

@@ -1,9 +1,9 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports IdealSoftControls
-Imports IdealSoft_Classe_Dados
-Imports IdealSoft_Funcoes
+Imports JaltaRioControls
+Imports JaltaRio_Classe_Dados
+Imports JaltaRio_Funcoes
 Imports S9_Ambiente
 Imports S9_Classe_Dados
 Imports S9_Classe_Dados.Util
@@ -127,7 +127,7 @@ Public Class Tela_Rel_Metas_Vendas
                                        Sub()
                                            Elemento.Height = _Pesquisa_Funcionario.Altura_Minima
 
-                                           If TypeOf Janela Is IdealSoftJanela_Host Then
+                                           If TypeOf Janela Is JaltaRioJanela_Host Then
                                                Janela.Width = _Pesquisa_Funcionario.Largura_Minima
                                            End If
                                        End Sub, False)
@@ -146,7 +146,7 @@ Public Class Tela_Rel_Metas_Vendas
 
                                             Elemento.Width = _Pesquisa_Funcionario.Largura_Minima
 
-                                            If TypeOf Janela Is IdealSoftJanela_Host Then
+                                            If TypeOf Janela Is JaltaRioJanela_Host Then
                                                 Janela.Height = _Pesquisa_Funcionario.Altura_Minima
                                             End If
                                         End Sub, False)
@@ -268,7 +268,7 @@ Public Class Tela_Rel_Metas_Vendas
     Private Sub Botoes_Controle_Tela_Antes_Acoplar(sender As Object, e As ControleTelaEventArgs) Handles Botoes_Controle_Tela.Antes_Acoplar
         Dim janela As Window = Janela_Responsavel
 
-        If TypeOf (janela) Is IdealSoftJanela_Host Then
+        If TypeOf (janela) Is JaltaRioJanela_Host Then
             ' While docked in an IdealSoftJanela_Host, the host window cannot be resized.
             janela.ResizeMode = ResizeMode.NoResize
         End If

@@ -1,8 +1,8 @@
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports S9_Classe_Dados
 Imports S9_Classes
 Imports S9_Funcoes
-Imports IdealSoft_Classe_Dados
+Imports JaltaRio_Classe_Dados
 Imports S9_Excecao
 Imports S9_Utilitarios_Dados
 Imports S9_Excecao.Excecoes
@@ -10,7 +10,7 @@ Imports S9_Excecao.Excecoes.Validacao
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 Imports S9_Ambiente
 Imports S9_Classe_Dados.Util
 Imports S9_Classe_Dados.Util.Log
@@ -21,7 +21,7 @@ Imports S9_Classe_Dados.Util.Log.[Enum]
 ''' panels that resize this element while they are shown.
 ''' </summary>
 Public Class Tela_Rel_Pedidos
-    Inherits IdealSoftTela_Acoplavel
+    Inherits JaltaRioTela_Acoplavel
 
 #Region "Atributos / Objetos"
 
@@ -291,13 +291,13 @@ Public Class Tela_Rel_Pedidos
                                                                                                                                             ' The window is resized only when Janela_Responsavel
                                                                                                                                             ' is an IdealSoftJanela_Host. Otherwise only this
                                                                                                                                             ' element changes size.
-                                                                                                                                            If TypeOf HostWindow Is IdealSoftJanela_Host Then
+                                                                                                                                            If TypeOf HostWindow Is JaltaRioJanela_Host Then
                                                                                                                                                 HostWindow.Width = TargetWidth
                                                                                                                                             End If
                                                                                                                                         End Sub, False)
                                                      Animar_Largura(HostElement, HostElement.ActualWidth, TargetWidth, Nothing, 100, 0, Sub()
                                                                                                                                            HostElement.Width = TargetWidth
-                                                                                                                                           If TypeOf HostWindow Is IdealSoftJanela_Host Then
+                                                                                                                                           If TypeOf HostWindow Is JaltaRioJanela_Host Then
                                                                                                                                                HostWindow.Height = TargetHeight
                                                                                                                                            End If
                                                                                                                                        End Sub, False)
@@ -333,7 +333,7 @@ Public Class Tela_Rel_Pedidos
 
         Animar_Altura(HostElement, HostElement.ActualHeight, Me._Pesquisa_Prod_Serv.Altura_Minima, Nothing, 100, 0, Sub()
                                                                                                                         HostElement.Height = _Pesquisa_Prod_Serv.Altura_Minima
-                                                                                                                        If TypeOf HostWindow Is IdealSoftJanela_Host Then
+                                                                                                                        If TypeOf HostWindow Is JaltaRioJanela_Host Then
                                                                                                                             HostWindow.Width = _Pesquisa_Prod_Serv.Largura_Minima
                                                                                                                         End If
                                                                                                                     End Sub, False)
@@ -344,7 +344,7 @@ Public Class Tela_Rel_Pedidos
                                                                                                                          _Pesquisa_Prod_Serv.Abrir_Selecao(Tela_Raiz, Tela_Em_Si, Dtp_Inicio, Text_Produto.Text, New Thickness(30, 40, 30, 25), Text_Produto, False, Botoes_Controle_Tela.Mostrar_Chanfro, True, True, True)
                                                                                                                          Extensoes_Opacidade.Exibir(_Pesquisa_Prod_Serv, 100, 0, Nothing, True)
                                                                                                                          HostElement.Width = _Pesquisa_Prod_Serv.Largura_Minima
-                                                                                                                         If TypeOf HostWindow Is IdealSoftJanela_Host Then
+                                                                                                                         If TypeOf HostWindow Is JaltaRioJanela_Host Then
                                                                                                                              HostWindow.Height = _Pesquisa_Prod_Serv.Altura_Minima
                                                                                                                          End If
                                                                                                                      End Sub, False)
@@ -430,7 +430,7 @@ Public Class Tela_Rel_Pedidos
 
         Animar_Altura(HostElement, HostElement.ActualHeight, Me._Pesquisa_Fornecedor.Altura_Minima, Nothing, 100, 0, Sub()
                                                                                                                          HostElement.Height = _Pesquisa_Fornecedor.Altura_Minima
-                                                                                                                         If TypeOf Janela_Master Is IdealSoftJanela_Host Then
+                                                                                                                         If TypeOf Janela_Master Is JaltaRioJanela_Host Then
                                                                                                                              Janela_Master.Width = _Pesquisa_Fornecedor.Largura_Minima
                                                                                                                          End If
                                                                                                                      End Sub, False)
@@ -439,7 +439,7 @@ Public Class Tela_Rel_Pedidos
                                                                                                                           _Pesquisa_Fornecedor.Abrir_Selecao(Tela_Raiz, Tela_Em_Si, Text_Produto, Text_Fornecedor.Text, New Thickness(30, 45, 30, 25), Text_Fornecedor, False, Botoes_Controle_Tela.Mostrar_Chanfro, True, True, True)
                                                                                                                           Extensoes_Opacidade.Exibir(_Pesquisa_Fornecedor, 100, 0, Nothing, True)
                                                                                                                           HostElement.Width = _Pesquisa_Fornecedor.Largura_Minima
-                                                                                                                          If TypeOf Janela_Master Is IdealSoftJanela_Host Then
+                                                                                                                          If TypeOf Janela_Master Is JaltaRioJanela_Host Then
                                                                                                                               Janela_Master.Height = _Pesquisa_Fornecedor.Altura_Minima
                                                                                                                           End If
                                                                                                                       End Sub, False)

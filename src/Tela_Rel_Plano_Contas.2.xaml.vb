@@ -2,6 +2,6 @@
 ''' Report screen, hosted like the other IdealSoftTela_Acoplavel screens.
 ''' </summary>
 Public Class Tela_Rel_Plano_Contas
-    Inherits IdealSoftControls.IdealSoftTela_Acoplavel
+    Inherits JaltaRioControls.JaltaRioTela_Acoplavel
 
 End Class

@@ -3,10 +3,10 @@ Imports S9_Funcoes
 Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Classes
 Imports S9_Classe_Dados.Util.Log
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 
 Partial Public Class Tela_Rel_Produtos_Comprar
-    Inherits IdealSoftControls.IdealSoftTela_Acoplavel
+    Inherits JaltaRioControls.JaltaRioTela_Acoplavel
 
     ''' <summary>
     ''' Validation failures arrive as typed exceptions whose Nome_Campo picks the field to mark and

@@ -1,6 +1,6 @@
 Imports System.Windows
 Imports System.Windows.Input
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports S9_Classes
 Imports S9_Classe_Dados
 Imports S9_Ambiente.Ambiente
@@ -109,7 +109,7 @@ Public Class Tela_Rel_Saldo_Caixas
                                                           ' The host window is resized only when it is an
                                                           ' IdealSoftJanela_Host. In any other window, only
                                                           ' this element changes size.
-                                                          If TypeOf ParentWindow Is IdealSoftControls.IdealSoftJanela_Host Then
+                                                          If TypeOf ParentWindow Is JaltaRioControls.JaltaRioJanela_Host Then
                                                               ParentWindow.Width = ExpandedWidth
                                                           End If
                                                       End Sub,
@@ -122,7 +122,7 @@ Public Class Tela_Rel_Saldo_Caixas
                                                        0,
                                                        Sub()
                                                            TargetElement.Width = ExpandedWidth
-                                                           If TypeOf ParentWindow Is IdealSoftControls.IdealSoftJanela_Host Then
+                                                           If TypeOf ParentWindow Is JaltaRioControls.JaltaRioJanela_Host Then
                                                                ParentWindow.Height = ExpandedHeight
                                                            End If
                                                        End Sub,
@@ -346,7 +346,7 @@ Public Class Tela_Rel_Saldo_Caixas
 
         ' A new help popup is created only when none exists yet or the previous one is no
         ' longer visible. Repeated clicks while it is open do not stack popups.
-        If Ajuda_Rel_Saldos_Todos_Caixas Is Nothing OrElse Ajuda_Rel_Saldos_Todos_Caixas.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Nao_Visivel Then
+        If Ajuda_Rel_Saldos_Todos_Caixas Is Nothing OrElse Ajuda_Rel_Saldos_Todos_Caixas.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Nao_Visivel Then
             Ajuda_Rel_Saldos_Todos_Caixas = New Ajuda_Rel_Saldos_Todos_Caixas
             Ajuda_Rel_Saldos_Todos_Caixas.Mostrar(Me, B_Ajuda_Rel_Saldos_Todos_Caixas)
         End If

@@ -1,5 +1,5 @@
 Imports System.Windows
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 Imports S9_Funcoes
 Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Classes
@@ -7,7 +7,7 @@ Imports S9_Classe_Dados.Util.Log
 Imports S9_Ambiente
 
 Partial Public Class Tela_Rel_Ultima_Compra_Produtos
-    Inherits IdealSoftControls.IdealSoftTela_Acoplavel
+    Inherits JaltaRioControls.JaltaRioTela_Acoplavel
 
 #Region "IMPRIMIR"
 

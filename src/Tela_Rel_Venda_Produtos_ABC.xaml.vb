@@ -3,16 +3,16 @@ Imports System.Windows.Controls
 Imports System.Windows.Input
 Imports S9_Classes
 Imports S9_Classe_Dados
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 Imports S9_Ambiente
 Imports System.Data.Entity
 Imports S9_Classe_Dados.Util
 Imports S9_Utilitarios_Dados
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports S9_Funcoes
 Imports S9_Excecao
 
-Partial Public Class Tela_Rel_Venda_Produtos_ABC : Inherits IdealSoftTela_Acoplavel
+Partial Public Class Tela_Rel_Venda_Produtos_ABC : Inherits JaltaRioTela_Acoplavel
 
 #Region "Controladores"
 
@@ -282,7 +282,7 @@ Partial Public Class Tela_Rel_Venda_Produtos_ABC : Inherits IdealSoftTela_Acopla
         Modulo_Animacoes.Animar_Altura(objeto, CInt(objeto.ActualHeight), CInt(_Pesquisa_Fornecedor.MinHeight), , 100, 0,
                                        Sub()
                                            objeto.Height = _Pesquisa_Fornecedor.MinHeight
-                                           If TypeOf tela_pesquisa Is IdealSoftJanela_Host Then
+                                           If TypeOf tela_pesquisa Is JaltaRioJanela_Host Then
                                                tela_pesquisa.Width = _Pesquisa_Fornecedor.MinWidth
                                            End If
                                        End Sub, False)
@@ -294,7 +294,7 @@ Partial Public Class Tela_Rel_Venda_Produtos_ABC : Inherits IdealSoftTela_Acopla
                                             _Pesquisa_Fornecedor.Abrir_Selecao(Tela_Raiz, Tela_Em_Si, Me.Text_Classe_Cliente, Text_Fornecedor.Text, New Thickness(10, 50, 10, 50), Text_Fornecedor, False, True, True, True, True)
                                             _Pesquisa_Fornecedor.Exibir(100, 0, , True)
                                             objeto.Width = _Pesquisa_Fornecedor.MinWidth
-                                            If TypeOf tela_pesquisa Is IdealSoftJanela_Host Then
+                                            If TypeOf tela_pesquisa Is JaltaRioJanela_Host Then
                                                 tela_pesquisa.Height = _Pesquisa_Fornecedor.MinHeight
                                             End If
                                         End Sub, False)

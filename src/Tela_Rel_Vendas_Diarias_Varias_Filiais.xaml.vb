@@ -6,7 +6,7 @@ Imports System.Linq
 Imports S9_Utilitarios_Dados
 Imports S9_Excecao
 Imports S9_Ambiente
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports System.Windows
 Imports System.Windows.Input
 
@@ -14,7 +14,7 @@ Imports System.Windows.Input
 ''' Interaction logic for Tela_Rel_Vendas_Diarias_Varias_Filiais.xaml
 ''' </summary>
 Partial Public Class Tela_Rel_Vendas_Diarias_Varias_Filiais
-    Inherits IdealSoftTela_Acoplavel
+    Inherits JaltaRioTela_Acoplavel
 
 
     Public WithEvents Controlador As New Classe_Vendas_Diarias_Varias_Filiais_Relatorio

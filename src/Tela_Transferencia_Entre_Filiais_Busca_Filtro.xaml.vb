@@ -1,7 +1,7 @@
 Imports S9_Classe_Dados
 Imports S9_Classes
 Imports S9_Utilitarios_Dados
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 Imports System.ComponentModel
 Imports S9_Ambiente
 Imports System.Windows

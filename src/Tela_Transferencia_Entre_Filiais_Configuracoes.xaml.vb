@@ -4,7 +4,7 @@ Imports S9_Funcoes
 Imports S9_Utilitarios_Dados
 Imports S9_Excecao.Excecoes
 Imports S9_Funcoes.Modulo_Animacoes
-Imports IdealSoftControls
+Imports JaltaRioControls
 
 Public Class Tela_Transferencia_Entre_Filiais_Configuracoes
     Private WithEvents _DChcker As New DirtyChecker
@@ -98,13 +98,13 @@ Public Class Tela_Transferencia_Entre_Filiais_Configuracoes
         ' pushes it to the bound source right away. Together with the Unchecked handler below,
         ' this keeps Unir_Produtos from being checked while Permitir_Repitidos is off.
         Permitir_Repitidos.IsChecked = True
-        Permitir_Repitidos.GetBindingExpression(IdealSoftCheckBox.IsCheckedProperty).UpdateSource()
+        Permitir_Repitidos.GetBindingExpression(JaltaRioCheckBox.IsCheckedProperty).UpdateSource()
     End Sub
 
     Private Sub Permitir_Repitidos_Unchecked(sender As Object, e As RoutedEventArgs) Handles Permitir_Repitidos.Unchecked
         ' The reverse of the rule above: repeats can't be turned off while merging stays on.
         Unir_Produtos.IsChecked = False
-        Unir_Produtos.GetBindingExpression(IdealSoftCheckBox.IsCheckedProperty).UpdateSource()
+        Unir_Produtos.GetBindingExpression(JaltaRioCheckBox.IsCheckedProperty).UpdateSource()
     End Sub
 
 End Class

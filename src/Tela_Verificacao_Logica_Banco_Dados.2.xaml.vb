@@ -2,6 +2,6 @@
 ''' Database consistency check screen, hosted like the other IdealSoftTela_Acoplavel screens.
 ''' </summary>
 Public Class Tela_Verificacao_Logica_Banco_Dados
-    Inherits IdealSoftControls.IdealSoftTela_Acoplavel
+    Inherits JaltaRioControls.JaltaRioTela_Acoplavel
 
 End Class

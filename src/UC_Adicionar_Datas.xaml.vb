@@ -5,7 +5,7 @@ Option Infer Off
 Imports System.Windows.Input
 Imports S9_Classes
 Imports S9_Funcoes
-Imports IdealSoftControls
+Imports JaltaRioControls
 
 Public Class UC_Adicionar_Datas
 

@@ -3,7 +3,7 @@ Imports System.ComponentModel
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports IdealSoft_Funcoes.IdealSoft
+Imports JaltaRio_Funcoes.JaltaRio
 Imports S9_Ambiente
 Imports S9_Classe_Dados
 Imports S9_Classes

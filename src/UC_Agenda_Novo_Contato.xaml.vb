@@ -6,7 +6,7 @@ Imports S9_Excecao.Excecoes
 Imports S9_Funcoes.Funcoes
 Imports S9_Recursos
 Imports S9_DirtyChecker
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports S9_Funcoes
 Imports System.Windows.Controls
 

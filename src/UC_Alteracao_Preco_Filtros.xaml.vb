@@ -386,7 +386,7 @@ Partial Public Class UC_Alteracao_Preco_Filtros
         With _Pesquisa_Prod_Serv.Controlador.Controlador_Filtro_Busca_Avancada
             ' The item type is fixed to the code read for Tipo_Item.Serv. Its selector is disabled
             ' so the user cannot change it from the filter panel.
-            .Tipo_Prod_Serv = IdealSoft_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Classes.Classe_ProdServ_Filtros_Avancados.Tipo_Item.Serv)
+            .Tipo_Prod_Serv = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Classes.Classe_ProdServ_Filtros_Avancados.Tipo_Item.Serv)
             CType(_Pesquisa_Prod_Serv.UserControl_Filtro, UC_ProdServ_Busca_Avancada_Filtro_Consulta_2).Tipo_Item.IsEnabled = False
 
             ' MinHeight and MinWidth belong to the screen itself, not to the With target, even
@@ -437,7 +437,7 @@ Partial Public Class UC_Alteracao_Preco_Filtros
     Private Sub B_Ajuda_Fornecedor_MouseUp(sender As Object, e As Input.MouseButtonEventArgs) Handles B_Ajuda_Fornecedor.MouseUp
         ' A new help popup is created only when none exists yet or the last one is closed.
         ' Clicking again while it is open does nothing.
-        If (Ajuda_Fornecedor Is Nothing) OrElse (Ajuda_Fornecedor.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Fechada) Then
+        If (Ajuda_Fornecedor Is Nothing) OrElse (Ajuda_Fornecedor.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechada) Then
             Ajuda_Fornecedor = New Ajuda_Calculo_Fornecedor
             Ajuda_Fornecedor.Mostrar(Me, B_Ajuda_Fornecedor, Nothing)
         End If

@@ -24,7 +24,7 @@ Public Class UC_Avisos_Financeiro
         ' opens no second copy.
         Static dja As Ajuda_Financeiro_Diario
 
-        If dja Is Nothing OrElse dja.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Fechado Then
+        If dja Is Nothing OrElse dja.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechado Then
 
             dja = New Ajuda_Financeiro_Diario
             dja.Mostrar(Me, B_Ajuda_Financeiro_Diario)
@@ -37,7 +37,7 @@ Public Class UC_Avisos_Financeiro
         Static djb As Ajuda_Protesto_Retirados
 
         ' As above: a new pop-up is built only when none exists or the last one reports Fechado.
-        If djb Is Nothing OrElse djb.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Fechado Then
+        If djb Is Nothing OrElse djb.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechado Then
 
             djb = New Ajuda_Protesto_Retirados
             djb.Mostrar(Me, B_Ajuda_Retirados_Protesto)

@@ -6,9 +6,9 @@ Imports S9_Utilitarios_Dados
 Imports S9_Recursos
 Imports S9_Classe_Dados
 Imports S9_Ambiente
-Imports IdealSoft_Funcoes
-Imports IdealSoft_Funcoes.IdealSoft
-Imports IdealSoftControls
+Imports JaltaRio_Funcoes
+Imports JaltaRio_Funcoes.JaltaRio
+Imports JaltaRioControls
 
 Public Class UC_Caixa_Movimento_Cartao_Debito_v2
 
@@ -19,7 +19,7 @@ Public Class UC_Caixa_Movimento_Cartao_Debito_v2
             ' Cached per control instance once the search finds a parent; while it is still
             ' Nothing, every access searches the visual tree again.
             Static Tela_Encontrada As Tela_Caixa_Movimento_v2
-            If Tela_Encontrada Is Nothing Then Tela_Encontrada = IdealSoft_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of Tela_Caixa_Movimento_v2)(Me, Nothing)
+            If Tela_Encontrada Is Nothing Then Tela_Encontrada = JaltaRio_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of Tela_Caixa_Movimento_v2)(Me, Nothing)
             Return Tela_Encontrada
         End Get
     End Property
@@ -69,8 +69,8 @@ Public Class UC_Caixa_Movimento_Cartao_Debito_v2
                                                                 Tela_Pai.Controlador.Controlador_Aba_Cartao_Debito.Envia_Propriedade_Alterada("Valor_Adicionar")
                                                                 ' Pulls the new totals into the bound controls right
                                                                 ' away instead of waiting for the binding to notice.
-                                                                Adic_Cartao_Debito_Valor.GetBindingExpression(IdealSoftTextBoxNumerico.ValorProperty).UpdateTarget()
-                                                                Tela_Pai.Valor_Total_Adicionado.GetBindingExpression(IdealSoftTextBlockNumerico.ValorProperty).UpdateTarget()
+                                                                Adic_Cartao_Debito_Valor.GetBindingExpression(JaltaRioTextBoxNumerico.ValorProperty).UpdateTarget()
+                                                                Tela_Pai.Valor_Total_Adicionado.GetBindingExpression(JaltaRioTextBlockNumerico.ValorProperty).UpdateTarget()
                                                                 B_Adic_Cartao_Debito_Valor.Focus()
                                                             End Sub
 
@@ -129,12 +129,12 @@ Public Class UC_Caixa_Movimento_Cartao_Debito_v2
 #End Region
 
     Private Sub _Tela_Pesquisar_Cartao_Concluiu_Pesquisa(Parcelas As IEnumerable(Of IFinanceiro_Contas)) Handles _Tela_Pesquisar_Cartao.Entidades_Selecionadas
-        Me.Ret_Cartao_Debito_Valor.GetBindingExpression(IdealSoftTextBoxNumerico.ValorProperty).UpdateTarget()
+        Me.Ret_Cartao_Debito_Valor.GetBindingExpression(JaltaRioTextBoxNumerico.ValorProperty).UpdateTarget()
         ' Both lists get their own collection built from the same selection, so changing one does
         ' not change the other.
         Tela_Pai.Controlador.Controlador_Aba_Cartao_Debito.Parcelas_Remover = Parcelas.ToObservableCollection
         Tela_Pai.Controlador.Controlador_Aba_Cartao_Debito.Parcelas_Remover_Detalhes = Parcelas.ToObservableCollection
-        Tela_Pai.Valor_Total_Retirado.GetBindingExpression(IdealSoftTextBlockNumerico.ValorProperty).UpdateTarget()
+        Tela_Pai.Valor_Total_Retirado.GetBindingExpression(JaltaRioTextBlockNumerico.ValorProperty).UpdateTarget()
     End Sub
 
 #End Region

@@ -187,7 +187,7 @@ Public Class UC_Caixas_Fazer_Venda
         ' A new help popup is created only when none exists or the last one is hidden. Clicking
         ' while it is shown does nothing.
         If Me._Ajuda_Fazer_Venda Is Nothing OrElse
-           Me._Ajuda_Fazer_Venda.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Oculto Then
+           Me._Ajuda_Fazer_Venda.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Oculto Then
 
             Me._Ajuda_Fazer_Venda = New Ajuda_Fazer_Venda_Caixas
             Me._Ajuda_Fazer_Venda.Mostrar(Me, B_Ajuda_Fazer_Venda, Nothing)
@@ -199,10 +199,10 @@ Public Class UC_Caixas_Fazer_Venda
     Private Sub CheckBox_Funcionarios_Checked(sender As Object, e As RoutedEventArgs) Handles CheckBox_Funcionarios_Fazer_Venda.Checked
         ' Made visible first so the fade-in from 0 to 1 can be seen.
         Me.Grid_Lista_Fazer_Venda.Visibility = Windows.Visibility.Visible
-        IdealSoft_Funcoes.Opacidade.Animar_Opacidade(Grid_Lista_Fazer_Venda, 0, 1, 150, 0, Nothing, True)
+        JaltaRio_Funcoes.Opacidade.Animar_Opacidade(Grid_Lista_Fazer_Venda, 0, 1, 150, 0, Nothing, True)
     End Sub
     Private Sub CheckBox_Funcionarios_Unchecked(sender As Object, e As RoutedEventArgs) Handles CheckBox_Funcionarios_Fazer_Venda.Unchecked
-        IdealSoft_Funcoes.Opacidade.Animar_Opacidade(Grid_Lista_Fazer_Venda, 1, 0, 150, 0,
+        JaltaRio_Funcoes.Opacidade.Animar_Opacidade(Grid_Lista_Fazer_Venda, 1, 0, 150, 0,
                                                      Sub()
                                                          ' The fade-out lasts 150 ms and the box may be
                                                          ' checked again before it ends. Collapsing only

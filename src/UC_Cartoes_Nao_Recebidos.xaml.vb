@@ -64,11 +64,11 @@ Public Class UC_Cartoes_Nao_Recebidos
         Tela_Pai.Incrementa_Pesquisa_Terminada()
     End Sub
 
-    Private Sub Lista_Alterou_Ordenacao(coluna As Object, e As IdealSoftControls.Alterou_OrdenacaoEventArgs) Handles ListBox_Cartoes_Nao_Recebidos.Alterou_Ordenacao
+    Private Sub Lista_Alterou_Ordenacao(coluna As Object, e As JaltaRioControls.Alterou_OrdenacaoEventArgs) Handles ListBox_Cartoes_Nao_Recebidos.Alterou_Ordenacao
         ' Only the template column headed "Cliente" switches templates. A sort by Codigo_Cli_For
         ' highlights the code, and any other sort path highlights the name.
-        If TypeOf e.Coluna Is IdealSoftControls.IdealSoftDataGridColuna_Template Then
-            Dim ColunaTemplate = CType(e.Coluna, IdealSoftControls.IdealSoftDataGridColuna_Template)
+        If TypeOf e.Coluna Is JaltaRioControls.JaltaRioDataGridColuna_Template Then
+            Dim ColunaTemplate = CType(e.Coluna, JaltaRioControls.JaltaRioDataGridColuna_Template)
             If e.Coluna.Header = "Cliente" Then
                 If e.SortMemberPath = "Codigo_Cli_For" Then
                     ColunaTemplate.CellTemplate = CType(Me.FindResource("Template_Cliente_Destaque_Codigo"), DataTemplate)

@@ -1,5 +1,5 @@
 Imports S9_Classes
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports System.Windows.Controls.Primitives
 
 Public Class UC_Cartoes_TEF
@@ -42,7 +42,7 @@ Public Class UC_Cartoes_TEF
     Private Sub B_Ajuda_Config_Cartao_MouseUp(sender As System.Object, e As System.Windows.Input.MouseButtonEventArgs) Handles B_Ajuda_Config_Cartao.MouseUp
         ' A new help popup is created only when none exists or the last one was deactivated, so
         ' clicks while it is open do nothing.
-        If dfw Is Nothing OrElse dfw.Situacao = IdealSoftPopup_Situacao.Desativado Then
+        If dfw Is Nothing OrElse dfw.Situacao = JaltaRioPopup_Situacao.Desativado Then
             dfw = New Ajuda_Config_Cartao_Cartoes
             dfw.Mostrar(Me, B_Ajuda_Config_Cartao)
         End If

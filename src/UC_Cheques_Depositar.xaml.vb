@@ -112,9 +112,9 @@ Partial Public Class UC_Cheques_Depositar
     Tela_Pai.Incrementa_Pesquisa_Terminada()
   End Sub
 
-  Private Sub Lista_Alterou_Ordenacao(ByVal coluna As Object, ByVal e As IdealSoftControls.Alterou_OrdenacaoEventArgs) Handles Lista_Cheques_Depositar.Alterou_Ordenacao
-    If TypeOf (e.Coluna) Is IdealSoftControls.IdealSoftDataGridColuna_Template Then
-      Dim Coluna_Template As IdealSoftControls.IdealSoftDataGridColuna_Template = CType(e.Coluna, IdealSoftControls.IdealSoftDataGridColuna_Template)
+  Private Sub Lista_Alterou_Ordenacao(ByVal coluna As Object, ByVal e As JaltaRioControls.Alterou_OrdenacaoEventArgs) Handles Lista_Cheques_Depositar.Alterou_Ordenacao
+    If TypeOf (e.Coluna) Is JaltaRioControls.JaltaRioDataGridColuna_Template Then
+      Dim Coluna_Template As JaltaRioControls.JaltaRioDataGridColuna_Template = CType(e.Coluna, JaltaRioControls.JaltaRioDataGridColuna_Template)
 
       If e.Coluna.Header = "Cliente" Then
         ' Sorting by code highlights the code in the Cliente cell; any other sort path highlights

@@ -9,11 +9,11 @@ Partial Class UC_Classes_Impostos_Imposto_Imp_Fiscal
 
     Friend WithEvents Tipo_Produto As Global.System.Windows.Controls.Grid
 
-    Friend WithEvents ComboBox_Tipo_Produto As Global.IdealSoftControls.IdealSoftComboBox
+    Friend WithEvents ComboBox_Tipo_Produto As Global.JaltaRioControls.JaltaRioComboBox
 
     Friend WithEvents Grid_Perc_ICMS As Global.System.Windows.Controls.Grid
 
-    Friend WithEvents Perc_ICMS As Global.IdealSoftControls.IdealSoftTextBoxNumerico
+    Friend WithEvents Perc_ICMS As Global.JaltaRioControls.JaltaRioTextBoxNumerico
 
     Friend WithEvents Tela_Desabilitada_Imp_Fiscal_Prod As S9_Telas.DisabledScreen
 
@@ -21,11 +21,11 @@ Partial Class UC_Classes_Impostos_Imposto_Imp_Fiscal
 
     Friend WithEvents Tipo_Servico As Global.System.Windows.Controls.Grid
 
-    Friend WithEvents ComboBox_Tipo_Servico As Global.IdealSoftControls.IdealSoftComboBox
+    Friend WithEvents ComboBox_Tipo_Servico As Global.JaltaRioControls.JaltaRioComboBox
 
     Friend WithEvents Grid_Perc_ICMS_Servico As Global.System.Windows.Controls.Grid
 
-    Friend WithEvents Perc_ICMS_Servico As Global.IdealSoftControls.IdealSoftTextBoxNumerico
+    Friend WithEvents Perc_ICMS_Servico As Global.JaltaRioControls.JaltaRioTextBoxNumerico
 
     Friend WithEvents Tela_Desabilitada_Imp_Fiscal_Servico As S9_Telas.DisabledScreen
 End Class

@@ -1,7 +1,7 @@
 Imports System.Windows.Controls
 Imports System.Windows
 Imports TXTextControl.DocumentServer.Tables
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 Imports System.IO.Path
 Imports S9_Classes
 Imports S9_Funcoes

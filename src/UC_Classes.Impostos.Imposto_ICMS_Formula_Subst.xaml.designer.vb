@@ -9,8 +9,8 @@ Partial Class UC_Classes_Impostos_Imposto_ICMS_Formula_Subst
 
     Friend WithEvents Grid_Conteudo As Global.System.Windows.Controls.Grid
 
-    Friend WithEvents B_Ok As Global.IdealSoftControls.IdealSoftButton
+    Friend WithEvents B_Ok As Global.JaltaRioControls.JaltaRioButton
 
-    Friend WithEvents B_Cancelar As Global.IdealSoftControls.IdealSoftButton
+    Friend WithEvents B_Cancelar As Global.JaltaRioControls.JaltaRioButton
 
 End Class

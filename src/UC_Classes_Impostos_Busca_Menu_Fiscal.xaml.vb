@@ -1,9 +1,9 @@
 Imports System.Windows
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports S9_Funcoes
 Imports S9_Classe_Dados
 Imports S9_Classes
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 ''' <summary>
 ''' Puts the fiscal menu inside the tax class search screen. Its root grids and main menu come from
 ''' the enclosing Tela_Busca_Simples, so this control must sit inside that screen.
@@ -28,7 +28,7 @@ Public Class UC_Classes_Impostos_Busca_Menu_Fiscal
         End Get
     End Property
 
-    Public ReadOnly Property Menu_Principal As IdealSoftControls.IdealSoftMenu_Principal Implements ITela_Pai_Menu_Fiscal.Menu_Principal
+    Public ReadOnly Property Menu_Principal As JaltaRioControls.JaltaRioMenu_Principal Implements ITela_Pai_Menu_Fiscal.Menu_Principal
         Get
             Return Me.Tela_Pai.Menu_Pai
         End Get

@@ -2,7 +2,7 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports S9_Classes
 Imports S9_Funcoes
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 
 Public Class UC_Classes_Impostos_Imposto_COFINS
 

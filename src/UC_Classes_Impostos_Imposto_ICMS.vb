@@ -4,11 +4,11 @@ Imports System.Windows.Media.Animation
 Imports S9_Ambiente.Enumerador
 Imports System.Windows.Media
 Imports System.Windows.Controls
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports S9_Classe_Dados
-Imports IdealSoft_Classe_Dados
-Imports IdealSoft_Funcoes
-Imports IdealSoft_Funcoes.Opacidade
+Imports JaltaRio_Classe_Dados
+Imports JaltaRio_Funcoes
+Imports JaltaRio_Funcoes.Opacidade
 Imports S9_Funcoes
 Imports System.Windows.Input
 
@@ -593,7 +593,7 @@ Public Class UC_Classes_Impostos_Imposto_ICMS
         Static _Ajuda As Ajuda_ICMS_Preco_Tabelado_Maximo
         ' A new help pop-up is created only if none exists or the last one is closed, so repeated
         ' clicks do not stack pop-ups.
-        If _Ajuda Is Nothing OrElse _Ajuda.Situacao = IdealSoftPopup_Situacao.Fechada Then
+        If _Ajuda Is Nothing OrElse _Ajuda.Situacao = JaltaRioPopup_Situacao.Fechada Then
             _Ajuda = New Ajuda_ICMS_Preco_Tabelado_Maximo
 
             _Ajuda.Mostrar(Me, B_Ajuda_ICMS_Preco_Tabelado_Maximo, Nothing)
@@ -603,7 +603,7 @@ Public Class UC_Classes_Impostos_Imposto_ICMS
         Static _Ajuda As Ajuda_ICMS_Preco_Tabelado_Maximo
         ' A new help pop-up is created only if none exists or the last one is closed, so repeated
         ' clicks do not stack pop-ups.
-        If _Ajuda Is Nothing OrElse _Ajuda.Situacao = IdealSoftPopup_Situacao.Fechada Then
+        If _Ajuda Is Nothing OrElse _Ajuda.Situacao = JaltaRioPopup_Situacao.Fechada Then
             _Ajuda = New Ajuda_ICMS_Preco_Tabelado_Maximo
 
             _Ajuda.Mostrar(Me, B_Ajuda_ICMS_Preco_Tabelado_Maximo_Sugerido, Nothing)
@@ -634,7 +634,7 @@ Public Class UC_Classes_Impostos_Imposto_ICMS
         Static _Ajuda As Ajuda_ICMS_Perc_Aproveitamento
         ' A new help pop-up is created only if none exists or the last one is closed, so repeated
         ' clicks do not stack pop-ups.
-        If _Ajuda Is Nothing OrElse _Ajuda.Situacao = IdealSoftPopup_Situacao.Fechada Then
+        If _Ajuda Is Nothing OrElse _Ajuda.Situacao = JaltaRioPopup_Situacao.Fechada Then
             _Ajuda = New Ajuda_ICMS_Perc_Aproveitamento
 
             _Ajuda.Mostrar(Me, B_Ajuda_Perc_Aproveitamento, Nothing)
@@ -685,22 +685,22 @@ Public Class UC_Classes_Impostos_Imposto_ICMS
     Private Sub Valor_Base_Normal_Reduzida_LostFocus() Handles Valor_Base_Normal_Reduzida.LostFocus
         ' Pushes the typed value into the bound row before it is used, so the row holds it
         ' whatever the binding's update trigger is.
-        Me.Valor_Base_Normal_Reduzida.GetBindingExpression(IdealSoftTextBoxNumerico.ValorProperty).UpdateSource()
+        Me.Valor_Base_Normal_Reduzida.GetBindingExpression(JaltaRioTextBoxNumerico.ValorProperty).UpdateSource()
         If Me.Valor_Base_Normal_Reduzida.Valor > 0 AndAlso Me.Calcular_ICMS_Desonerado.IsChecked Then
             ' Reduced-by and exemption percentages match: a base reduced by 30 gives an exemption
             ' of 30. This copy happens only while exemption calculation is checked and the value
             ' is above 0.
             Me.Percentual_Desoneracao.Valor = Me.Valor_Base_Normal_Reduzida.Valor
-            Me.Percentual_Desoneracao.GetBindingExpression(IdealSoftTextBoxNumerico.ValorProperty).UpdateSource()
+            Me.Percentual_Desoneracao.GetBindingExpression(JaltaRioTextBoxNumerico.ValorProperty).UpdateSource()
         End If
     End Sub
     Private Sub Valor_Base_Normal_Reduzida_Para_LostFocus() Handles Valor_Base_Normal_Reduzida_Para.LostFocus
-        Me.Valor_Base_Normal_Reduzida_Para.GetBindingExpression(IdealSoftTextBoxNumerico.ValorProperty).UpdateSource()
+        Me.Valor_Base_Normal_Reduzida_Para.GetBindingExpression(JaltaRioTextBoxNumerico.ValorProperty).UpdateSource()
         If Me.Valor_Base_Normal_Reduzida_Para.Valor > 0 AndAlso Me.Calcular_ICMS_Desonerado.IsChecked Then
             ' Reduced-to and exemption percentages are complements: a base reduced to 70 gives an
             ' exemption of 100 - 70 = 30. A value of 0 leaves the exemption percentage unchanged.
             Me.Percentual_Desoneracao.Valor = 100 - Me.Valor_Base_Normal_Reduzida_Para.Valor
-            Me.Percentual_Desoneracao.GetBindingExpression(IdealSoftTextBoxNumerico.ValorProperty).UpdateSource()
+            Me.Percentual_Desoneracao.GetBindingExpression(JaltaRioTextBoxNumerico.ValorProperty).UpdateSource()
         End If
     End Sub
     ''' <summary>

@@ -1,9 +1,9 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports S9_Classes
-Imports IdealSoft_Funcoes.Arvore_Logica
-Imports IdealSoft_Funcoes.Opacidade
-Imports IdealSoft_Funcoes.Extensoes_Opacidade
+Imports JaltaRio_Funcoes.Arvore_Logica
+Imports JaltaRio_Funcoes.Opacidade
+Imports JaltaRio_Funcoes.Extensoes_Opacidade
 ''' <summary>
 ''' Interaction logic for UC_Classes_Impostos_Imposto_Outros.xaml
 ''' </summary>

@@ -19,7 +19,7 @@ Partial Public Class UC_Classes_Impostos_Imposto_PIS
     '''<summary>
     '''ComboBox_CST_PIS Name Field
     '''</summary>
-    Friend WithEvents ComboBox_CST_PIS As IdealSoftControls.IdealSoftComboBox
+    Friend WithEvents ComboBox_CST_PIS As JaltaRioControls.JaltaRioComboBox
 
     '''<summary>
     '''Grid_PIS_Normal Name Field
@@ -29,7 +29,7 @@ Partial Public Class UC_Classes_Impostos_Imposto_PIS
     '''<summary>
     '''Calcula_PIS_Normal Name Field
     '''</summary>
-    Friend WithEvents Calcula_PIS_Normal As IdealSoftControls.IdealSoftCheckBox
+    Friend WithEvents Calcula_PIS_Normal As JaltaRioControls.JaltaRioCheckBox
 
     '''<summary>
     '''PIS_Normal_Conteudo Name Field
@@ -44,17 +44,17 @@ Partial Public Class UC_Classes_Impostos_Imposto_PIS
     '''<summary>
     '''Base_Norm_Soma_Frete Name Field
     '''</summary>
-    Friend WithEvents Base_Norm_Soma_Frete As IdealSoftControls.IdealSoftCheckBox
+    Friend WithEvents Base_Norm_Soma_Frete As JaltaRioControls.JaltaRioCheckBox
 
     '''<summary>
     '''Base_Norm_Soma_Desp_Acess Name Field
     '''</summary>
-    Friend WithEvents Base_Norm_Soma_Desp_Acess As IdealSoftControls.IdealSoftCheckBox
+    Friend WithEvents Base_Norm_Soma_Desp_Acess As JaltaRioControls.JaltaRioCheckBox
 
     '''<summary>
     '''Percentual_Norm Name Field
     '''</summary>
-    Friend WithEvents Percentual_Norm As IdealSoftControls.IdealSoftTextBoxNumerico
+    Friend WithEvents Percentual_Norm As JaltaRioControls.JaltaRioTextBoxNumerico
 
     '''<summary>
     '''Separador_PIS Name Field
@@ -69,7 +69,7 @@ Partial Public Class UC_Classes_Impostos_Imposto_PIS
     '''<summary>
     '''Calcula_PIS_Substituicao Name Field
     '''</summary>
-    Friend WithEvents Calcula_PIS_Substituicao As IdealSoftControls.IdealSoftCheckBox
+    Friend WithEvents Calcula_PIS_Substituicao As JaltaRioControls.JaltaRioCheckBox
 
     '''<summary>
     '''PIS_Substituicao_Conteudo Name Field
@@ -84,22 +84,22 @@ Partial Public Class UC_Classes_Impostos_Imposto_PIS
     '''<summary>
     '''Base_Subs_Soma_Frete Name Field
     '''</summary>
-    Friend WithEvents Base_Subs_Soma_Frete As IdealSoftControls.IdealSoftCheckBox
+    Friend WithEvents Base_Subs_Soma_Frete As JaltaRioControls.JaltaRioCheckBox
 
     '''<summary>
     '''Base_Subst_Soma_Desp_Acess Name Field
     '''</summary>
-    Friend WithEvents Base_Subst_Soma_Desp_Acess As IdealSoftControls.IdealSoftCheckBox
+    Friend WithEvents Base_Subst_Soma_Desp_Acess As JaltaRioControls.JaltaRioCheckBox
 
     '''<summary>
     '''Base_Subst_Retencao Name Field
     '''</summary>
-    Friend WithEvents Base_Subst_Retencao As IdealSoftControls.IdealSoftCheckBox
+    Friend WithEvents Base_Subst_Retencao As JaltaRioControls.JaltaRioCheckBox
 
     '''<summary>
     '''Percentual_Subst Name Field
     '''</summary>
-    Friend WithEvents Percentual_Subst As IdealSoftControls.IdealSoftTextBoxNumerico
+    Friend WithEvents Percentual_Subst As JaltaRioControls.JaltaRioTextBoxNumerico
 
     '''<summary>
     '''Tela_Desabilitada_PIS Name Field

@@ -19,7 +19,7 @@ Public Class UC_Classificacao_Produtos_ABC_Gravar
     Public ReadOnly Property Tela_Pai As ClassificacaoAbcScreen
         Get
             If _Tela_Pai Is Nothing Then
-                _Tela_Pai = IdealSoft_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of ClassificacaoAbcScreen)(Me)
+                _Tela_Pai = JaltaRio_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of ClassificacaoAbcScreen)(Me)
             End If
             Return _Tela_Pai
         End Get

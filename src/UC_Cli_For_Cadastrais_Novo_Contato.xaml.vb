@@ -2,8 +2,8 @@ Imports System.ComponentModel
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports IdealSoft_Classe_Dados
-Imports IdealSoft_Funcoes.Objetos
+Imports JaltaRio_Classe_Dados
+Imports JaltaRio_Funcoes.Objetos
 Imports S9_Ambiente.Enumerador
 Imports S9_Classe_Dados
 Imports S9_Classes
@@ -155,7 +155,7 @@ Partial Public Class NewContactControl
         _DChecker.Start()
     End Sub
 
-    Private Sub B_Gravar_Valida_Gravacao(sender As Object, e As IdealSoftControls.Valida_GravacaoEventArgs) Handles B_Gravar.Valida_Gravacao
+    Private Sub B_Gravar_Valida_Gravacao(sender As Object, e As JaltaRioControls.Valida_GravacaoEventArgs) Handles B_Gravar.Valida_Gravacao
 
         ' Checks the Inserir permission for an unsaved contact (Ordem 0) and Atualizar otherwise.
         ' On refusal nothing is saved.

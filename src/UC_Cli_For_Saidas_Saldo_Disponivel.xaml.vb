@@ -1,5 +1,5 @@
 Public Class UC_Cli_For_Saidas_Saldo_Disponivel
-    Inherits IdealSoftControls.IdealSoftPopup
+    Inherits JaltaRioControls.JaltaRioPopup
 #Region "Atributos"
     Private _Valor_Utilizado As Decimal
     Private _Valor_Disponivel As Decimal

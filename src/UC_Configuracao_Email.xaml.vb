@@ -1,8 +1,8 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports IdealSoftControls
-Imports IdealSoft_Funcoes
+Imports JaltaRioControls
+Imports JaltaRio_Funcoes
 Imports S9_Ambiente
 Imports S9_Excecao.Excecoes
 Imports S9_Funcoes
@@ -154,7 +154,7 @@ Public Class UC_Configuracao_Email
 
     Private Sub B_Ajuda_Tipo_Passo_Cobranca_MouseDown(sender As Object, e As MouseButtonEventArgs) Handles B_Ajuda_Tipo_Passo_Cobranca.MouseDown
         ' A new popup is created only when none is open, so repeated clicks do not stack popups.
-        If Ajd_Popup_Tipo_Passo_Cobranca Is Nothing OrElse Ajd_Popup_Tipo_Passo_Cobranca.Situacao = IdealSoftPopup_Situacao.Fechado Then
+        If Ajd_Popup_Tipo_Passo_Cobranca Is Nothing OrElse Ajd_Popup_Tipo_Passo_Cobranca.Situacao = JaltaRioPopup_Situacao.Fechado Then
             Ajd_Popup_Tipo_Passo_Cobranca = New Ajuda_Passo_Email
             Ajd_Popup_Tipo_Passo_Cobranca.Mostrar(Me, B_Ajuda_Tipo_Passo_Cobranca)
         End If

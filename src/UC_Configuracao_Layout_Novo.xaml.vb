@@ -1,9 +1,9 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports IdealSoft_Funcoes
-Imports IdealSoft_Funcoes.Objetos
-Imports IdealSoftControls
+Imports JaltaRio_Funcoes
+Imports JaltaRio_Funcoes.Objetos
+Imports JaltaRioControls
 Imports S9_Ambiente
 Imports S9_Classe_Dados
 Imports S9_Funcoes
@@ -157,7 +157,7 @@ Public Class UC_Configuracao_Layout_Novo
                     Controle = Me.Nome
             End Select
             Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Normal, Nothing, Controle, Nothing, "", TextAlignment.Center, False, True, False)
-        Catch ex As S9_Excecao.Excecoes.Classe_Dados_IdealSoft_LINQ.Falha_Gravacao
+        Catch ex As S9_Excecao.Excecoes.Classe_Dados_JaltaRio_LINQ.Falha_Gravacao
             e.Ocorreu_Erro = True
             Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Erro", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Normal, Nothing, Me.B_Gravar, Nothing, "", TextAlignment.Center, False, True, False)
         Catch ex As Exception
@@ -215,7 +215,7 @@ Public Class UC_Configuracao_Layout_Novo
         Static Ajuda As Ajuda_Mostrar_Campos
         ' Opens at most one help popup at a time, and a new one only after the previous one has
         ' closed.
-        If Ajuda Is Nothing OrElse Ajuda.Situacao = IdealSoftPopup_Situacao.Fechado Then
+        If Ajuda Is Nothing OrElse Ajuda.Situacao = JaltaRioPopup_Situacao.Fechado Then
             Ajuda = New Ajuda_Mostrar_Campos
             Ajuda.Mostrar(Me, Me.B_Ajuda_Mostrar_Campos, Nothing)
         End If

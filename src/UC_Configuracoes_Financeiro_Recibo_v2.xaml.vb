@@ -13,7 +13,7 @@ Public Class UC_Configuracoes_Financeiro_Recibo_v2
     Private Sub B_Ajuda_Valor_Restante_MouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles B_Ajuda_Valor_Restante.MouseUp
         ' Keeps one help popup at a time: a new one opens only if none exists or the last was
         ' closed.
-        If ghq Is Nothing OrElse ghq.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Fechada Then
+        If ghq Is Nothing OrElse ghq.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechada Then
             ghq = New Ajuda_Valor_Restante
             ghq.Mostrar(Me, Me.B_Ajuda_Valor_Restante)
         End If

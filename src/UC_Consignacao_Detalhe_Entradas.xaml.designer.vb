@@ -26,5 +26,5 @@ Partial Public Class UC_Consignacao_Detalhe_Entradas
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Friend WithEvents B_Voltar As IdealSoftControls.IdealSoftButton
+    Friend WithEvents B_Voltar As JaltaRioControls.JaltaRioButton
 End Class

@@ -5,12 +5,12 @@ Imports System.Windows.Controls
 Imports System.ComponentModel
 Imports System.Windows.Controls.Primitives
 Imports System.Windows.Media.Animation
-Imports IdealSoftControls.IdealSoftDataGridColuna_Template
+Imports JaltaRioControls.JaltaRioDataGridColuna_Template
 
 Imports S9_Funcoes.Dialogo
 Imports S9_Funcoes.Modulo_Animacoes
 Imports S9_Funcoes.Conversao_de_Dados
-Imports IdealSoft_Funcoes.Ex_Enumeradores
+Imports JaltaRio_Funcoes.Ex_Enumeradores
 
 Imports S9_Classes
 Imports S9_Classe_Dados
@@ -20,12 +20,12 @@ Imports S9_Funcoes
 Imports S9_Controles
 
 Imports System.Windows.Threading
-Imports IdealSoftControls
+Imports JaltaRioControls
 
 Imports System.Windows.Controls.Label
 
 Imports S9_Telas.BankAccountIdentificationScreen
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 
 #End Region
 
@@ -83,9 +83,9 @@ Partial Public Class UC_Conta_Bancaria_Identificacao_Lancamentos_v2
 
         ' Only template columns carry the account highlight. Sorting any other column leaves the
         ' current template unchanged.
-        If TypeOf e.Coluna Is IdealSoftDataGridColuna_Template Then
+        If TypeOf e.Coluna Is JaltaRioDataGridColuna_Template Then
 
-            Dim Coluna_Template As IdealSoftDataGridColuna_Template = e.Coluna
+            Dim Coluna_Template As JaltaRioDataGridColuna_Template = e.Coluna
 
             ' Sorting by Codigo_Conta bolds the code. Any other sort of this column, including by
             ' name, restores the name template the XAML starts with.
@@ -113,7 +113,7 @@ Partial Public Class UC_Conta_Bancaria_Identificacao_Lancamentos_v2
         If String.IsNullOrEmpty(Exportar.FileName) Then Return
 
         Try
-            DataGrid_Lancamentos.Exportar(IdealSoftControls.IdealSoftDataGrid.Formato_Exportacao.Excel, Arquivo)
+            DataGrid_Lancamentos.Exportar(JaltaRioControls.JaltaRioDataGrid.Formato_Exportacao.Excel, Arquivo)
 
         Catch ex As Exception
             ' Export errors are shown to the user instead of propagating.

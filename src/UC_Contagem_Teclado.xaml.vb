@@ -3,8 +3,8 @@ Imports System.Windows.Controls
 Imports System.Windows.Data
 Imports System.Windows.Input
 Imports System.Windows.Threading
-Imports IdealSoftControls
-Imports IdealSoft_Funcoes
+Imports JaltaRioControls
+Imports JaltaRio_Funcoes
 Imports S9_Ambiente
 Imports S9_Ambiente.Ambiente
 Imports S9_Classe_Dados
@@ -62,7 +62,7 @@ Public Class UC_Contagem_Teclado
 
         Select Case e.Key
             Case Key.Enter, Key.Tab
-                If CType(e.OriginalSource, IdealSoftTextBox).Name = Busca_Produto.Name Then
+                If CType(e.OriginalSource, JaltaRioTextBox).Name = Busca_Produto.Name Then
                     ' A leading "*" re-enables Qtde after "Somente entrada" disabled it, so that
                     ' one code can take a typed quantity. Replace below strips every "*", not only
                     ' the first: "*123" is looked up as "123".
@@ -100,7 +100,7 @@ Public Class UC_Contagem_Teclado
                     ElseIf e.Key = Key.Tab Then
                         Busca_Produto.MoveFocus(New TraversalRequest(FocusNavigationDirection.Next))
                     End If
-                ElseIf CType(e.OriginalSource, IdealSoftTextBoxNumerico).Name = Qtde.Name Then
+                ElseIf CType(e.OriginalSource, JaltaRioTextBoxNumerico).Name = Qtde.Name Then
                     If e.Key = Key.Enter Then
                         B_Ok_Click()
                     Else
@@ -180,7 +180,7 @@ Public Class UC_Contagem_Teclado
     Private Sub B_Ajuda_Teclado_Leitor_Contagem_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Ajuda_Teclado_Leitor_Contagem.MouseUp
         ' Keeps a single help popup: a new one is created only when none exists or the last one
         ' was closed.
-        If _ajudaTecladoLeitor Is Nothing OrElse _ajudaTecladoLeitor.Situacao = IdealSoftPopup_Situacao.Fechado Then
+        If _ajudaTecladoLeitor Is Nothing OrElse _ajudaTecladoLeitor.Situacao = JaltaRioPopup_Situacao.Fechado Then
             _ajudaTecladoLeitor = New Ajuda_Teclado_Leitor_Contagem()
             _ajudaTecladoLeitor.Mostrar(Me, B_Ajuda_Teclado_Leitor_Contagem)
         End If
@@ -204,7 +204,7 @@ Public Class UC_Contagem_Teclado
         ' filter both come from Produto_Atual.
         Dim ProdutoAtual As View_Prod_Serv_Resumido_Saida = Tela_Pai.Controlador_Contagem.Controlador_Contagem_Produtos.Produto_Atual
 
-        Dim dg As New IdealSoftDataGridColuna_Texto
+        Dim dg As New JaltaRioDataGridColuna_Texto
 
         dg.IsReadOnly = True
         dg.Header = "Lote"
@@ -213,7 +213,7 @@ Public Class UC_Contagem_Teclado
         dg.ClipboardContentBinding = New Binding("Lote")
         dg.CanUserSort = True
         dg.SortMemberPath = "Lote"
-        Dim dg_Fabricacao As New IdealSoftDataGridColuna_DataHora
+        Dim dg_Fabricacao As New JaltaRioDataGridColuna_DataHora
         dg_Fabricacao.IsReadOnly = True
         dg_Fabricacao.Header = "Fabricação"
         dg_Fabricacao.MinWidth = 120
@@ -221,7 +221,7 @@ Public Class UC_Contagem_Teclado
         dg_Fabricacao.ClipboardContentBinding = New Binding("Data_Fabricacao")
         dg_Fabricacao.CanUserSort = True
         dg_Fabricacao.SortMemberPath = "Data_Fabricacao"
-        Dim dg_Validade As New IdealSoftDataGridColuna_DataHora
+        Dim dg_Validade As New JaltaRioDataGridColuna_DataHora
         dg_Validade.IsReadOnly = True
         dg_Validade.Header = "Validade"
         dg_Validade.MinWidth = 120
@@ -229,7 +229,7 @@ Public Class UC_Contagem_Teclado
         dg_Validade.ClipboardContentBinding = New Binding("Data_Validade")
         dg_Validade.CanUserSort = True
         dg_Validade.SortMemberPath = "Data_Validade"
-        Dim dgi As New IdealSoftDataGridColuna_Numerica
+        Dim dgi As New JaltaRioDataGridColuna_Numerica
         dgi.IsReadOnly = True
         dgi.Header = "Qtde."
         dgi.MinWidth = 120

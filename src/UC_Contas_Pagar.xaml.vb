@@ -106,9 +106,9 @@ Partial Public Class UC_Contas_Pagar
     Tela_Pai.Incrementa_Pesquisa_Terminada()
   End Sub
 
-  Private Sub Lista_Alterou_Ordenacao(ByVal coluna As Object, ByVal e As IdealSoftControls.Alterou_OrdenacaoEventArgs) Handles Lista.Alterou_Ordenacao
-    If TypeOf (e.Coluna) Is IdealSoftControls.IdealSoftDataGridColuna_Template Then
-      Dim Coluna_Template As IdealSoftControls.IdealSoftDataGridColuna_Template = CType(e.Coluna, IdealSoftControls.IdealSoftDataGridColuna_Template)
+  Private Sub Lista_Alterou_Ordenacao(ByVal coluna As Object, ByVal e As JaltaRioControls.Alterou_OrdenacaoEventArgs) Handles Lista.Alterou_Ordenacao
+    If TypeOf (e.Coluna) Is JaltaRioControls.JaltaRioDataGridColuna_Template Then
+      Dim Coluna_Template As JaltaRioControls.JaltaRioDataGridColuna_Template = CType(e.Coluna, JaltaRioControls.JaltaRioDataGridColuna_Template)
 
       ' Applies only to template columns headed exactly "Fornecedor"; a code sort picks the code
       ' highlight template, any other sort the name one.

@@ -107,9 +107,9 @@ Partial Public Class UC_Contas_Receber
     Tela_Pai.Incrementa_Pesquisa_Terminada()
   End Sub
 
-  Private Sub Lista_Alterou_Ordenacao(ByVal coluna As Object, ByVal e As IdealSoftControls.Alterou_OrdenacaoEventArgs) Handles Lista.Alterou_Ordenacao
-    If TypeOf (e.Coluna) Is IdealSoftControls.IdealSoftDataGridColuna_Template Then
-      Dim Coluna_Template As IdealSoftControls.IdealSoftDataGridColuna_Template = CType(e.Coluna, IdealSoftControls.IdealSoftDataGridColuna_Template)
+  Private Sub Lista_Alterou_Ordenacao(ByVal coluna As Object, ByVal e As JaltaRioControls.Alterou_OrdenacaoEventArgs) Handles Lista.Alterou_Ordenacao
+    If TypeOf (e.Coluna) Is JaltaRioControls.JaltaRioDataGridColuna_Template Then
+      Dim Coluna_Template As JaltaRioControls.JaltaRioDataGridColuna_Template = CType(e.Coluna, JaltaRioControls.JaltaRioDataGridColuna_Template)
 
       ' The header match is the exact text "Fornecedor"; sorting by Codigo_Cli_For shows the code
       ' highlight, anything else the name highlight. FindResource throws if a key is missing.

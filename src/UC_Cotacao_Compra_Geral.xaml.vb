@@ -1,13 +1,13 @@
 Imports System.Windows
 Imports System.Windows.Controls
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 Imports S9_Classe_Dados
 Imports S9_Classes
 Imports S9_Funcoes
 Imports S9_Utilitarios_Dados
 Imports S9_Excecao
 Imports S9_Ambiente
-Imports IdealSoftControls
+Imports JaltaRioControls
 Public Class PurchaseQuoteControl
     Public Property Tela_Pai As Tela_Cotacao_Compra
 
@@ -294,9 +294,9 @@ Public Class PurchaseQuoteControl
     Private Sub DataGrid_Produtos_Alterou_Ordenacao(coluna As Object, ByVal e As Alterou_OrdenacaoEventArgs) Handles DataGrid_Produtos.Alterou_Ordenacao
         ' Only template columns change. The header text and sort paths must match these literals,
         ' or no template is swapped.
-        If TypeOf e.Coluna Is IdealSoftDataGridColuna_Template Then
+        If TypeOf e.Coluna Is JaltaRioDataGridColuna_Template Then
             'Se colocar em ordem crescente/decrescente, então tenho que extender a cédula do DataGrid
-            Dim colDatagrid = CType(e.Coluna, IdealSoftDataGridColuna_Template)
+            Dim colDatagrid = CType(e.Coluna, JaltaRioDataGridColuna_Template)
 
             If e.Coluna.Header = "Produto" Then
                 If e.SortMemberPath = "Prod_Serv_Codigo" Then

@@ -3,7 +3,7 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Controls.Primitives
 Imports S9_Classe_Dados
-Imports IdealSoft_Classe_Dados
+Imports JaltaRio_Classe_Dados
 Imports S9_Classe_Dados.Classe_Locais_Estoque
 Imports S9_Classes
 Imports S9_Classes.Classe_Produtos
@@ -12,7 +12,7 @@ Imports S9_Excecao.Excecoes
 Imports S9_Excecao
 Imports S9_Funcoes
 Imports S9_Utilitarios_Dados
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports DocumentFormat.OpenXml.Office2010.CustomUI
 Imports System.Windows.Forms
 
@@ -183,10 +183,10 @@ Partial Public Class UC_Cotacao_Compra_Lancar_Cotacoes
     ''' </summary>
     Private Sub Lista_Fornecedor_Alterou_Ordenacao(sender As Object, e As Alterou_OrdenacaoEventArgs) Handles Lista_Fornecedor.Alterou_Ordenacao
 
-        If TypeOf e.Coluna Is IdealSoftDataGridColuna_Template Then
+        If TypeOf e.Coluna Is JaltaRioDataGridColuna_Template Then
 
             'Coluna de template.
-            Dim Coluna As IdealSoftDataGridColuna_Template = e.Coluna
+            Dim Coluna As JaltaRioDataGridColuna_Template = e.Coluna
 
             ' Matches the Header text set in the XAML. Renaming the column there breaks this swap.
             If e.Coluna.Header = "Fornecedor" Then
@@ -211,10 +211,10 @@ Partial Public Class UC_Cotacao_Compra_Lancar_Cotacoes
 
     Private Sub Datagrid_Itens_Alterou_Ordenacao(ByVal sender As Object, ByVal e As Alterou_OrdenacaoEventArgs) Handles Datagrid_Itens.Alterou_Ordenacao
 
-        If TypeOf e.Coluna Is IdealSoftDataGridColuna_Template Then
+        If TypeOf e.Coluna Is JaltaRioDataGridColuna_Template Then
 
             'Coluna de template.
-            Dim Coluna As IdealSoftDataGridColuna_Template = e.Coluna
+            Dim Coluna As JaltaRioDataGridColuna_Template = e.Coluna
 
             If e.Coluna.Header = "Produto" Then
 

@@ -1,5 +1,5 @@
 Imports System.Windows.Controls
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports S9_Classe_Dados
 
 ''' <summary>

@@ -1,7 +1,7 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports S9_Classe_Dados
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports S9_Funcoes
 ''' <summary>
 ''' Interaction logic for UC_Documento_Manutencao_Geral_Altera_Data.xaml

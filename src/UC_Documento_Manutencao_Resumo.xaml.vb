@@ -1,5 +1,5 @@
 Imports System.Windows.Controls
-Imports IdealSoftControls
+Imports JaltaRioControls
 
 ''' <summary>
 ''' Interaction logic for UC_Documento_Manutencao_Resumo.xaml

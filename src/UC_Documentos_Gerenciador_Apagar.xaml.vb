@@ -6,8 +6,8 @@ Imports S9_Classes
 Imports S9_Classe_Dados
 Imports System.Windows
 Imports System.Windows.Controls
-Imports IdealSoft_Classe_Dados
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Classe_Dados
+Imports JaltaRio_Funcoes
 Imports S9_Excecao
 Imports S9_Funcoes
 Imports S9_Funcoes.Modulo_Animacoes
@@ -31,7 +31,7 @@ Public Class UC_Documentos_Gerenciador_Apagar
             If _pai Is Nothing Then
                 ' The parent is looked up in the visual tree once and cached; a Nothing result is
                 ' not cached, so the lookup repeats until the control is attached.
-                _pai = IdealSoft_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of Tela_Documentos_Gerenciador)(Me)
+                _pai = JaltaRio_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of Tela_Documentos_Gerenciador)(Me)
             End If
             Return _pai
         End Get

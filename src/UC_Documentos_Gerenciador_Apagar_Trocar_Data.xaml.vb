@@ -7,8 +7,8 @@ Imports S9_Classe_Dados
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports IdealSoft_Classe_Dados
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Classe_Dados
+Imports JaltaRio_Funcoes
 Imports S9_Excecao
 Imports S9_Funcoes
 Imports S9_Funcoes.Modulo_Animacoes

@@ -4,7 +4,7 @@ Imports System.Windows.Input
 Imports S9_Classe_Dados
 Imports S9_Classes
 Imports S9_Funcoes
-Imports IdealSoftControls
+Imports JaltaRioControls
 
 Public Class UC_Documentos_Gerenciador_Filtros_Busca
     Inherits UserControl
@@ -33,7 +33,7 @@ Public Class UC_Documentos_Gerenciador_Filtros_Busca
     End Sub
 
 
-    Private Sub _Controlador_Pesquisa_Concluida(sender As Object, e As IdealSoft_Classe_Dados.Pesquisa_ConcluidaEventArgs) Handles _Controlador.Pesquisa_Concluida
+    Private Sub _Controlador_Pesquisa_Concluida(sender As Object, e As JaltaRio_Classe_Dados.Pesquisa_ConcluidaEventArgs) Handles _Controlador.Pesquisa_Concluida
         e.Handled = True
         Dispatcher.BeginInvoke(
             Sub()

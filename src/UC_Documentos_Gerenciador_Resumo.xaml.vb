@@ -3,7 +3,7 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports S9_Classe_Dados
 Imports S9_Funcoes
-Imports IdealSoftControls
+Imports JaltaRioControls
 
 Public Class UC_Documentos_Gerenciador_Resumo
     Inherits UserControl
@@ -15,7 +15,7 @@ Public Class UC_Documentos_Gerenciador_Resumo
             ' it is still Nothing.
             Static _Tela_Pai As Tela_Documentos_Gerenciador
 
-            If _Tela_Pai Is Nothing Then _Tela_Pai = IdealSoft_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of Tela_Documentos_Gerenciador)(Me, Nothing)
+            If _Tela_Pai Is Nothing Then _Tela_Pai = JaltaRio_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of Tela_Documentos_Gerenciador)(Me, Nothing)
 
             Return _Tela_Pai
         End Get

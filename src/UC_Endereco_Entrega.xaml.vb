@@ -8,9 +8,9 @@ Imports S9_Classes
 Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Funcoes
 Imports S9_Funcoes.Dialogo
-Imports IdealSoft_Boletos
-Imports IdealSoft_Classe_Dados
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Boletos
+Imports JaltaRio_Classe_Dados
+Imports JaltaRio_Funcoes
 Imports S9_Recursos
 
 Partial Public Class DeliveryAddressView
@@ -163,7 +163,7 @@ Partial Public Class DeliveryAddressView
 
 #Region "Grid"
 
-    Private Sub Balao_Gravar_Verifica_Sucesso(ByVal sender As Object, ByVal e As IdealSoftControls.IdealSoftBalaoAviso_Verifica_SucessoEventArgs) _
+    Private Sub Balao_Gravar_Verifica_Sucesso(ByVal sender As Object, ByVal e As JaltaRioControls.JaltaRioBalaoAviso_Verifica_SucessoEventArgs) _
         Handles Balao_Gravar.Verifica_Sucesso
 
         Dim Mensagem_Erro As String = ""
@@ -194,7 +194,7 @@ Partial Public Class DeliveryAddressView
                     Combo_UF.Mensagem_Erro = ex.Message
                     Campo = Combo_UF
                 Case "Data da Entrega"
-                    CType(Data_Promessa, IdealSoftControls.IdealSoftTextBox).Mensagem_Erro = ex.Message
+                    CType(Data_Promessa, JaltaRioControls.JaltaRioTextBox).Mensagem_Erro = ex.Message
                     Campo = Data_Promessa
                 Case "Placa"
                     _UC_Endereco_Entrega.Placa_Veiculo.Mensagem_Erro = ex.Message
@@ -383,7 +383,7 @@ Partial Public Class DeliveryAddressView
 
     Private WithEvents _Pesquisa_Transportadora As Tela_Busca_Simples(Of S9DbContext, Frete, Frete_Transportadora_Busca, Classe_Frete_Transportadora, UC_Tela_Transportadora)
 
-    Private Sub Busca_Transportadora_Frete_Clicou_Lupa(ByVal sender As Object, ByVal e As IdealSoftControls.Clicou_LupaEventArgs) _
+    Private Sub Busca_Transportadora_Frete_Clicou_Lupa(ByVal sender As Object, ByVal e As JaltaRioControls.Clicou_LupaEventArgs) _
         Handles Busca_Transportadora_Frete.Clicou_Lupa
 
         _Pesquisa_Transportadora = New Tela_Busca_Simples(Of S9DbContext, Frete, Frete_Transportadora_Busca, Classe_Frete_Transportadora, UC_Tela_Transportadora)("Transportadoras - Busca",
@@ -489,11 +489,11 @@ Partial Public Class DeliveryAddressView
 
         ' Only IdealSoftButton sources are handled; clicks from other button types inside the list
         ' are ignored.
-        If Not TypeOf e.OriginalSource Is IdealSoftControls.IdealSoftButton Then Exit Sub
+        If Not TypeOf e.OriginalSource Is JaltaRioControls.JaltaRioButton Then Exit Sub
 
         Dim Frete_Selecionado As View_Frete_Simples
 
-        Dim Item_Lista As IdealSoftControls.IdealSoftListBoxItem = Arvore_Visual.Localiza_Visual_Parent(Of IdealSoftControls.IdealSoftListBoxItem)(CType(e.OriginalSource, IdealSoftControls.IdealSoftButton), Nothing)
+        Dim Item_Lista As JaltaRioControls.JaltaRioListBoxItem = Arvore_Visual.Localiza_Visual_Parent(Of JaltaRioControls.JaltaRioListBoxItem)(CType(e.OriginalSource, JaltaRioControls.JaltaRioButton), Nothing)
 
         ' Selecting the row raises Grid_Transportes_SelectionChanged before Confirmar_Frete runs,
         ' so Detalhe_Transportadora and Valor_Frete_Selecionado already match the clicked row.

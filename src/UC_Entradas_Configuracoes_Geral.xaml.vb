@@ -7,7 +7,7 @@ Public Class UC_Entradas_Configuracoes_Geral
     Static hum As Ajuda_Manter_Desc_Perc_Entradas
     ' Static keeps the popup across clicks. A new one opens only if none exists or the last was
     ' closed.
-    If hum Is Nothing OrElse hum.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Fechado Then
+    If hum Is Nothing OrElse hum.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechado Then
       hum = New Ajuda_Manter_Desc_Perc_Entradas
       hum.Mostrar(Me, B_Ajuda_Manter_Desc_Perc_Entradas, Nothing)
     End If

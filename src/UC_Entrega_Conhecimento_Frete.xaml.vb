@@ -3,7 +3,7 @@ Imports S9_Funcoes
 Imports S9_Classes
 Imports S9_Utilitarios_Dados
 Imports S9_DirtyChecker
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
@@ -23,7 +23,7 @@ Public Class UC_Entrega_Conhecimento_Frete
         Get
             ' The visual tree is walked on each access, so Controlador works only while this
             ' control sits inside a MovementScreenBase.
-            Return IdealSoft_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of MovementScreenBase)(Me, Nothing)
+            Return JaltaRio_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of MovementScreenBase)(Me, Nothing)
         End Get
     End Property
     Public ReadOnly Property Controlador As Classe_Movimento
@@ -387,8 +387,8 @@ Public Class UC_Entrega_Conhecimento_Frete
     End Sub
     Private Sub DataGrid_Frete_Alterou_Ordenacao(sender As Object, e As Alterou_OrdenacaoEventArgs) Handles DataGrid_Frete.Alterou_Ordenacao
 
-        If TypeOf e.Coluna Is IdealSoftDataGridColuna_Template Then
-            Dim Col = DirectCast(e.Coluna, IdealSoftDataGridColuna_Template)
+        If TypeOf e.Coluna Is JaltaRioDataGridColuna_Template Then
+            Dim Col = DirectCast(e.Coluna, JaltaRioDataGridColuna_Template)
 
             ' The template column shows the carrier code only when sorted by Transp_Codigo. Any
             ' other sort path shows the name.

@@ -1,4 +1,4 @@
-Imports IdealSoft_Classe_Dados
+Imports JaltaRio_Classe_Dados
 Imports System.Windows.Controls
 Imports S9_Classes
 Imports S9_Classe_Dados
@@ -20,7 +20,7 @@ Public Class UC_Entrega_Filtro
 			' The parent search screen is found by walking up the visual tree and cached once
 			' found. While nothing is found the lookup runs again on the next access.
 			If _Tela_Pai Is Nothing Then
-				_Tela_Pai = IdealSoft_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of Tela_Busca_Simples(Of S9DbContext, S9_Classe_Dados.Frete, View_Frete_Proprio_Busca, Classe_Frete_Transporte_Proprio, DeliveryScreen))(Me, Nothing)
+				_Tela_Pai = JaltaRio_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of Tela_Busca_Simples(Of S9DbContext, S9_Classe_Dados.Frete, View_Frete_Proprio_Busca, Classe_Frete_Transporte_Proprio, DeliveryScreen))(Me, Nothing)
 			End If
 
 			Return _Tela_Pai
@@ -39,7 +39,7 @@ Public Class UC_Entrega_Filtro
 
 			' Any failure while saving the filter list, including a bad cast, is shown in a dialog
 			' rather than rethrown.
-			CType(CType(Tela_Pai.Controlador, Classe_Frete).Controlador_Frete_Filtro, IdealSoftClasse_Dados(Of Configuracoes_Filtros, S9DbContext)).Gravar_Lista()
+			CType(CType(Tela_Pai.Controlador, Classe_Frete).Controlador_Frete_Filtro, JaltaRioClasse_Dados(Of Configuracoes_Filtros, S9DbContext)).Gravar_Lista()
 
 		Catch ex As Exception
 

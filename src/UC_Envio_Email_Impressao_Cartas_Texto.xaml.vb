@@ -2,7 +2,7 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Documents
 Imports System.Windows.Input
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports S9_Ambiente.Ambiente
 Imports S9_Classe_Dados
 Imports S9_Funcoes.Funcoes
@@ -38,7 +38,7 @@ Public Class UC_Envio_Email_Impressao_Cartas_Texto
     Private Ajuda_Texto As Ajuda_Texto_Envio_Email_Cartas
 
     Private Sub B_Ajuda_Texto_Envio_Email_Cartas_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Ajuda_Texto_Envio_Email_Cartas.MouseUp
-        If Ajuda_Texto Is Nothing OrElse Ajuda_Texto.Situacao = IdealSoftPopup_Situacao.Fechado Then
+        If Ajuda_Texto Is Nothing OrElse Ajuda_Texto.Situacao = JaltaRioPopup_Situacao.Fechado Then
             Ajuda_Texto = New Ajuda_Texto_Envio_Email_Cartas
             Ajuda_Texto.Mostrar(Me, B_Ajuda_Texto_Envio_Email_Cartas, Nothing)
         End If
@@ -172,7 +172,7 @@ Public Class UC_Envio_Email_Impressao_Cartas_Texto
         Popup_Intellisense.PlacementRectangle = placementRect
         Popup_Intellisense.IsOpen = True
         List_Observacao_Substituicao.Focus()
-        CType(List_Observacao_Substituicao.ItemContainerGenerator.ContainerFromIndex(0), IdealSoftListBoxItem).Focus()
+        CType(List_Observacao_Substituicao.ItemContainerGenerator.ContainerFromIndex(0), JaltaRioListBoxItem).Focus()
         Keyboard.Focus(List_Observacao_Substituicao.ItemContainerGenerator.ContainerFromIndex(0))
         List_Observacao_Substituicao.SelectedIndex = 0
 

@@ -6,7 +6,7 @@ Imports S9_Classe_Dados
 Imports S9_Classes
 Imports S9_Funcoes
 Imports S9_Recursos
-Imports IdealSoftControls
+Imports JaltaRioControls
 
 Public Class UC_Escritorio_Mensagem_Configuracao_Pastas
     Public Event Fechou_Tela()

@@ -1,10 +1,10 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports S9_Ambiente
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 Imports S9_Utilitarios_Dados
 Imports S9_Classe_Dados
-Imports IdealSoftControls
+Imports JaltaRioControls
 
 ''' <summary>
 ''' General payables settings tab. It must sit inside a
@@ -46,7 +46,7 @@ Public Class UC_Financeiro_Manutencao_Contas_Pagar_Configuracao_Geral
         End If
     End Sub
 
-    Private Sub Busca_Credito_Clicou_Lupa(sender As Object, e As IdealSoftControls.Clicou_LupaEventArgs) Handles Busca_Varias_Contas.Clicou_Lupa
+    Private Sub Busca_Credito_Clicou_Lupa(sender As Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles Busca_Varias_Contas.Clicou_Lupa
         Dim position As Thickness
 
         ' Starts the level-3 plan-of-accounts search from the text already typed in

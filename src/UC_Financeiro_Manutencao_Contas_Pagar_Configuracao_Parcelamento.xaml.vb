@@ -1,7 +1,7 @@
 Imports S9_Ambiente
 Imports S9_Utilitarios_Dados
 Imports S9_Classe_Dados
-Imports IdealSoftControls
+Imports JaltaRioControls
 
 ''' <summary>
 ''' Code-behind holds no logic; the controls are declared only in XAML.

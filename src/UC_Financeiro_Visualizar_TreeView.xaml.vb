@@ -76,7 +76,7 @@ Public Class UC_Financeiro_Visualizar_TreeView
         ' There is nothing to locate until the tree has items.
         If Me.TreeView_Financeiro.ItemsSource Is Nothing Then Return
 
-        Dim tvi As IdealSoftControls.IdealSoftTreeViewItem = IdealSoftControls.Auxiliar_IdealSoftTreeView.Localiza_TreeViewItem(Me.TreeView_Financeiro, Function(C As TreeViewItem) DirectCast((C.DataContext), Classe_Financeiro_TreeView).Ordem_Conta = _Pesquisa_Ordem_Conta)
+        Dim tvi As JaltaRioControls.JaltaRioTreeViewItem = JaltaRioControls.Auxiliar_JaltaRioTreeView.Localiza_TreeViewItem(Me.TreeView_Financeiro, Function(C As TreeViewItem) DirectCast((C.DataContext), Classe_Financeiro_TreeView).Ordem_Conta = _Pesquisa_Ordem_Conta)
 
         If Not tvi Is Nothing Then
             Me.Controle_Zoom.Aproximar_Item(tvi, 0)
@@ -100,7 +100,7 @@ Public Class UC_Financeiro_Visualizar_TreeView
 
     End Sub
 
-    Private Sub _Controlador_Financeiro_Busca_Pesquisa_Concluida(sender As Object, e As IdealSoft_Classe_Dados.Pesquisa_ConcluidaEventArgs) Handles _Controlador_Financeiro_Busca.Pesquisa_Concluida
+    Private Sub _Controlador_Financeiro_Busca_Pesquisa_Concluida(sender As Object, e As JaltaRio_Classe_Dados.Pesquisa_ConcluidaEventArgs) Handles _Controlador_Financeiro_Busca.Pesquisa_Concluida
 
         e.Handled = True
         Me.Dispatcher.BeginInvoke(
@@ -139,13 +139,13 @@ Public Class UC_Financeiro_Visualizar_TreeView
     ''' The selected item may be a root (found by index) or a child (found through its parent). If
     ''' no container exists yet, no zoom target is set.
     ''' </summary>
-    Private Sub Controle_Zoom_Preparando_Aproximar(ByRef e As IdealSoftControls.IdealSoftControleZoom_Aproximar_EventArgs) Handles Controle_Zoom.Preparando_Aproximar
+    Private Sub Controle_Zoom_Preparando_Aproximar(ByRef e As JaltaRioControls.JaltaRioControleZoom_Aproximar_EventArgs) Handles Controle_Zoom.Preparando_Aproximar
 
         If Me.TreeView_Financeiro.SelectedItem Is Nothing Then Return
 
-        Dim TVI As IdealSoftControls.IdealSoftTreeViewItem
+        Dim TVI As JaltaRioControls.JaltaRioTreeViewItem
         Dim Indice = Me.TreeView_Financeiro.Items.IndexOf(Me.TreeView_Financeiro.SelectedItem)
-        Dim item = IdealSoftControls.Auxiliar_IdealSoftTreeView.Localiza_TreeViewItem(Me.TreeView_Financeiro, Function(t As TreeViewItem) t.Items.Contains(Me.TreeView_Financeiro.SelectedItem))
+        Dim item = JaltaRioControls.Auxiliar_JaltaRioTreeView.Localiza_TreeViewItem(Me.TreeView_Financeiro, Function(t As TreeViewItem) t.Items.Contains(Me.TreeView_Financeiro.SelectedItem))
 
         If item Is Nothing Then
             TVI = Me.TreeView_Financeiro.ItemContainerGenerator.ContainerFromIndex(Indice)

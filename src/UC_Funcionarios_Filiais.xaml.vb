@@ -3,11 +3,11 @@ Imports S9_Ambiente
 Imports S9_Classe_Dados
 Imports S9_Funcoes
 Imports S9_Utilitarios_Dados
-Imports IdealSoft_Classe_Dados
+Imports JaltaRio_Classe_Dados
 Imports S9_Classe_Dados.Util.Log
 Imports S9_Classe_Dados.Util.Log.[Enum]
-Imports IdealSoftControls
-Imports IdealSoft_Funcoes
+Imports JaltaRioControls
+Imports JaltaRio_Funcoes
 Imports System.Windows.Interop
 
 ''' <summary>
@@ -59,13 +59,13 @@ Public Class UC_Funcionarios_Filiais
         ' The grid must be made visible before the fade-in, because a collapsed element is not
         ' rendered and the animation would not be seen.
         Me.Grid_Filiais.Visibility = Visibility.Visible
-        IdealSoft_Funcoes.Opacidade.Animar_Opacidade(Me.Grid_Filiais, 0, 1)
+        JaltaRio_Funcoes.Opacidade.Animar_Opacidade(Me.Grid_Filiais, 0, 1)
     End Sub
 
     Private Sub Filiais_Permitidas_Unchecked(sender As Object, e As RoutedEventArgs) Handles Filiais_Permitidas.Unchecked
-        Dim Callback As IdealSoft_Funcoes.Opacidade_CallBack 'Criamos a variável do Callback
+        Dim Callback As JaltaRio_Funcoes.Opacidade_CallBack 'Criamos a variável do Callback
         Callback = AddressOf Terminou_Esconder 'Falamos qual é a procedure que deve ser chamada quando terminar a animação
-        IdealSoft_Funcoes.Opacidade.Animar_Opacidade(Me.Grid_Filiais, 1, 0, 150, , Callback) 'Chamamos a animação e passamos pro CallBack para ele gerenciar
+        JaltaRio_Funcoes.Opacidade.Animar_Opacidade(Me.Grid_Filiais, 1, 0, 150, , Callback) 'Chamamos a animação e passamos pro CallBack para ele gerenciar
     End Sub
 
 
@@ -377,7 +377,7 @@ Public Class UC_Funcionarios_Filiais
     Private Sub B_Ajuda_Acesso_Permitido_MouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles B_Ajuda_Acesso_Permitido.MouseUp
         ' A new popup is created only when none exists or the last one is closed, so repeated
         ' clicks do not stack popups.
-        If pop_Ajuda_Acesso_Permitido Is Nothing OrElse pop_Ajuda_Acesso_Permitido.Situacao = IdealSoftPopup_Situacao.Fechado Then
+        If pop_Ajuda_Acesso_Permitido Is Nothing OrElse pop_Ajuda_Acesso_Permitido.Situacao = JaltaRioPopup_Situacao.Fechado Then
             pop_Ajuda_Acesso_Permitido = New Ajuda_Acesso_Permitido_Funcionarios
             pop_Ajuda_Acesso_Permitido.Mostrar(Me, Me.B_Ajuda_Acesso_Permitido)
         End If
@@ -386,7 +386,7 @@ Public Class UC_Funcionarios_Filiais
     Dim pop_Ajuda_Acesso_Restrito As Ajuda_Acesso_Restrito_Funcionarios
     Private Sub B_Ajuda_Acesso_Restrito_MouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles B_Ajuda_Acesso_Restrito.MouseUp
         ' A new popup is created only when none exists or the last one is closed.
-        If pop_Ajuda_Acesso_Restrito Is Nothing OrElse pop_Ajuda_Acesso_Restrito.Situacao = IdealSoftPopup_Situacao.Fechado Then
+        If pop_Ajuda_Acesso_Restrito Is Nothing OrElse pop_Ajuda_Acesso_Restrito.Situacao = JaltaRioPopup_Situacao.Fechado Then
             pop_Ajuda_Acesso_Restrito = New Ajuda_Acesso_Restrito_Funcionarios
             pop_Ajuda_Acesso_Restrito.Mostrar(Me, Me.B_Ajuda_Acesso_Restrito)
         End If
@@ -395,7 +395,7 @@ Public Class UC_Funcionarios_Filiais
     Dim pop_Ajuda_Filial As Ajuda_Filial_Funcionarios
     Private Sub B_Ajuda_Filial_MouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles B_Ajuda_Filial.MouseUp
         ' A new popup is created only when none exists or the last one is closed.
-        If pop_Ajuda_Filial Is Nothing OrElse pop_Ajuda_Filial.Situacao = IdealSoftPopup_Situacao.Fechado Then
+        If pop_Ajuda_Filial Is Nothing OrElse pop_Ajuda_Filial.Situacao = JaltaRioPopup_Situacao.Fechado Then
             pop_Ajuda_Filial = New Ajuda_Filial_Funcionarios
             pop_Ajuda_Filial.Mostrar(Me, Me.B_Ajuda_Filial)
         End If

@@ -32,7 +32,7 @@ Public Class UC_Funcionarios_Fotos
     '---------------------------------------------
     'Retorna o objeto imagem baseado na posição
     '---------------------------------------------
-    Private Function Retorna_Obj_Imagem(ByVal Posicao As Integer) As IdealSoftControls.IdealSoftImage
+    Private Function Retorna_Obj_Imagem(ByVal Posicao As Integer) As JaltaRioControls.JaltaRioImage
 
         ' Positions 0 to 4 map to the five image controls. Any other value returns Nothing, so
         ' callers check the range before using the result.
@@ -114,7 +114,7 @@ Public Class UC_Funcionarios_Fotos
         ' throw.
         If Posicao < 0 Or Posicao > 4 Then Exit Sub
 
-        Dim Imagem_A_Alterar As IdealSoftControls.IdealSoftImage = Retorna_Obj_Imagem(Posicao)
+        Dim Imagem_A_Alterar As JaltaRioControls.JaltaRioImage = Retorna_Obj_Imagem(Posicao)
         'Podemos pular todo esta parte de verificar pois ao abrir o File dialog
         'chamamos automaticamente o Changed event mesmo que o arquivo selecionado
         'seja igual
@@ -157,7 +157,7 @@ Public Class UC_Funcionarios_Fotos
         ' untouched, but the screen was already forced dirty above.
         If Arquivo = "" Then Exit Sub
 
-        Dim Imagem_A_Alterar As IdealSoftControls.IdealSoftImage
+        Dim Imagem_A_Alterar As JaltaRioControls.JaltaRioImage
 
         'Pede para o controlador alterar a foto.
         Me.Tela_Pai.Controlador.Altera_Foto(Posicao, Arquivo)
@@ -217,7 +217,7 @@ Public Class UC_Funcionarios_Fotos
         ' This is the same range guard as in Altera_Foto, and for the same reason.
         If Posicao < 0 Or Posicao > 4 Then Exit Sub
 
-        Dim Imagem_A_Alterar As IdealSoftControls.IdealSoftImage = Retorna_Obj_Imagem(Posicao)
+        Dim Imagem_A_Alterar As JaltaRioControls.JaltaRioImage = Retorna_Obj_Imagem(Posicao)
 
         ' An empty slot only shows a message and returns before the screen is forced dirty.
         If IsNothing(Imagem_A_Alterar.Imagem) = True Then
@@ -324,7 +324,7 @@ Public Class UC_Funcionarios_Fotos
 
         ' Only one help popup exists at a time. Clicks while it is open do nothing, and a new one
         ' is created only after the previous one is closed.
-        If dlu Is Nothing OrElse dlu.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Fechado Then
+        If dlu Is Nothing OrElse dlu.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechado Then
             'Mostra a Dlu
             dlu = New Ajuda_Fotos_Adicionais_Funcionarios
             dlu.Mostrar(Me, Me.B_Ajuda_Fotos_Adicionais)

@@ -1,5 +1,5 @@
 Imports System.Windows
-Imports IdealSoft_Funcoes.Arvore_Visual
+Imports JaltaRio_Funcoes.Arvore_Visual
 
 Partial Public Class UC_Importa_Ordem_Servico_Detalhes
 

@@ -1,10 +1,10 @@
 Public Class UC_Importa_Ordem_Servico_Itens_Utilizados
 
-Private Sub DataGrid_Itens_Utilizados_Alterou_Ordenacao(coluna As Object, e As IdealSoftControls.Alterou_OrdenacaoEventArgs) Handles DataGrid_Itens_Utilizados.Alterou_Ordenacao
+Private Sub DataGrid_Itens_Utilizados_Alterou_Ordenacao(coluna As Object, e As JaltaRioControls.Alterou_OrdenacaoEventArgs) Handles DataGrid_Itens_Utilizados.Alterou_Ordenacao
 
-        If TypeOf e.Coluna Is IdealSoftControls.IdealSoftDataGridColuna_Template Then
+        If TypeOf e.Coluna Is JaltaRioControls.JaltaRioDataGridColuna_Template Then
 
-            Dim col As IdealSoftControls.IdealSoftDataGridColuna_Template = e.Coluna
+            Dim col As JaltaRioControls.JaltaRioDataGridColuna_Template = e.Coluna
 
             ' The header text must match the XAML column header exactly, or sorting never swaps
             ' the template.

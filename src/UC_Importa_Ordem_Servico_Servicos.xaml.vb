@@ -1,11 +1,11 @@
 Public Class UC_Importa_Ordem_Servico_Servicos
 
-Private Sub DataGrid_Servicos_Utilizados_Alterou_Ordenacao(coluna As Object, e As IdealSoftControls.Alterou_OrdenacaoEventArgs) Handles DataGrid_Servicos_Utilizados.Alterou_Ordenacao
+Private Sub DataGrid_Servicos_Utilizados_Alterou_Ordenacao(coluna As Object, e As JaltaRioControls.Alterou_OrdenacaoEventArgs) Handles DataGrid_Servicos_Utilizados.Alterou_Ordenacao
 
         ' Only template columns are handled, so the Qtde text column never changes when sorted.
-        If TypeOf e.Coluna Is IdealSoftControls.IdealSoftDataGridColuna_Template Then
+        If TypeOf e.Coluna Is JaltaRioControls.JaltaRioDataGridColuna_Template Then
 
-            Dim col As IdealSoftControls.IdealSoftDataGridColuna_Template = e.Coluna
+            Dim col As JaltaRioControls.JaltaRioDataGridColuna_Template = e.Coluna
 
             ' The headers and sort paths below must match the XAML literally. A mismatch keeps the
             ' code-highlight template.

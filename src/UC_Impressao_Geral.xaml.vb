@@ -1,8 +1,8 @@
 Imports System.Windows
 Imports System.Windows.Controls
-Imports IdealSoft_Classe_Dados
-Imports IdealSoft_Funcoes
-Imports IdealSoftControls
+Imports JaltaRio_Classe_Dados
+Imports JaltaRio_Funcoes
+Imports JaltaRioControls
 Imports S9_Ambiente
 Imports S9_Classe_Dados
 Imports S9_Classes
@@ -300,7 +300,7 @@ Public Class LayoutPrintSettingsControl
         ' exists or the last one was closed, so repeated clicks do not stack popups.
         Static Ajuda_Geral_Margens As Ajuda_Geral_Margens
 
-        If Ajuda_Geral_Margens Is Nothing OrElse Ajuda_Geral_Margens.Situacao = IdealSoftPopup_Situacao.Fechado Then
+        If Ajuda_Geral_Margens Is Nothing OrElse Ajuda_Geral_Margens.Situacao = JaltaRioPopup_Situacao.Fechado Then
             Ajuda_Geral_Margens = New Ajuda_Geral_Margens
 
             Ajuda_Geral_Margens.Mostrar(Me, B_Ajuda_Geral_Margens, Nothing)
@@ -317,7 +317,7 @@ Public Class LayoutPrintSettingsControl
         ' Same single-instance rule as the margins help.
         Static Ajuda_Colunas As Ajuda_Configuracao_Colunas
 
-        If Ajuda_Colunas Is Nothing OrElse Ajuda_Colunas.Situacao = IdealSoftPopup_Situacao.Fechado Then
+        If Ajuda_Colunas Is Nothing OrElse Ajuda_Colunas.Situacao = JaltaRioPopup_Situacao.Fechado Then
             Ajuda_Colunas = New Ajuda_Configuracao_Colunas
 
             Ajuda_Colunas.Mostrar(Me, B_Ajuda_Colunas, Nothing)
@@ -334,7 +334,7 @@ Public Class LayoutPrintSettingsControl
         ' Same single-instance rule as the margins help.
         Static Ajuda_Etiquetas_Margens As Ajuda_Configuracao_Etiquetas_Margens
 
-        If Ajuda_Etiquetas_Margens Is Nothing OrElse Ajuda_Etiquetas_Margens.Situacao = IdealSoftPopup_Situacao.Fechado Then
+        If Ajuda_Etiquetas_Margens Is Nothing OrElse Ajuda_Etiquetas_Margens.Situacao = JaltaRioPopup_Situacao.Fechado Then
             Ajuda_Etiquetas_Margens = New Ajuda_Configuracao_Etiquetas_Margens
 
             Ajuda_Etiquetas_Margens.Mostrar(Me, B_Ajuda_Etiquetas_Margens, Nothing)
@@ -350,7 +350,7 @@ Public Class LayoutPrintSettingsControl
         ' Same single-instance rule as the margins help.
         Static Ajuda_Etiqueta_Tamanho As Ajuda_Configuracao_Tamanho
 
-        If Ajuda_Etiqueta_Tamanho Is Nothing OrElse Ajuda_Etiqueta_Tamanho.Situacao = IdealSoftPopup_Situacao.Fechado Then
+        If Ajuda_Etiqueta_Tamanho Is Nothing OrElse Ajuda_Etiqueta_Tamanho.Situacao = JaltaRioPopup_Situacao.Fechado Then
             Ajuda_Etiqueta_Tamanho = New Ajuda_Configuracao_Tamanho
 
             Ajuda_Etiqueta_Tamanho.Mostrar(Me, B_Ajuda_Etiqueta_Tamanho, Nothing)
@@ -433,7 +433,7 @@ Public Class LayoutPrintSettingsControl
         End Select
 
         'Retorna itens e posicao sem a margem dos lados
-        Dim Itens = From Item As IdealSoftLayoutConfiguravelItem In Tela_Pai.Grid_Layout.Items
+        Dim Itens = From Item As JaltaRioLayoutConfiguravelItem In Tela_Pai.Grid_Layout.Items
                     Where Item.Linha_Inicio + Item.Altura > Altura_Maxima OrElse
                           Item.Coluna_Inicio + Item.Largura > Largura_Maxima Select Item
 

@@ -5,7 +5,7 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Data
 Imports System.Windows.Input
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports S9_Classe_Dados
 Imports S9_Funcoes
 Imports S9_Utilitarios_Dados
@@ -18,7 +18,7 @@ Public Class UC_Imprime_Preco_Geral_Campos_Impressao
             ' The lookup result is cached once found. While it is Nothing, each access searches
             ' the visual tree again.
             If _Tela_Pai Is Nothing Then
-                _Tela_Pai = IdealSoft_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of Tela_Imprime_Preco)(Me, Nothing)
+                _Tela_Pai = JaltaRio_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of Tela_Imprime_Preco)(Me, Nothing)
             End If
 
             Return _Tela_Pai
@@ -63,12 +63,12 @@ Public Class UC_Imprime_Preco_Geral_Campos_Impressao
     Private Sub B_Adicionar_Tabela_Click(sender As Object, e As RoutedEventArgs) Handles B_Adicionar_Tabela.Click
 
         Dim Colunas_Tabela_Busca As New ObservableCollection(Of DataGridColumn)
-        Dim Colunas_Busca_Tabela_Preco As IdealSoftDataGridColuna_Texto
-        Dim Colunas_Busca_Nome As IdealSoftDataGridColuna_Texto
-        Dim Colunas_Busca_Tipo As IdealSoftDataGridColuna_Texto
+        Dim Colunas_Busca_Tabela_Preco As JaltaRioDataGridColuna_Texto
+        Dim Colunas_Busca_Nome As JaltaRioDataGridColuna_Texto
+        Dim Colunas_Busca_Tipo As JaltaRioDataGridColuna_Texto
         Dim Tela_Busca_Tabela_Preco As Tela_Busca_Basicos(Of View_Funcionarios_Tab_Bloqueadas_Tabelas_Preco, View_Funcionarios_Tab_Bloqueadas_Tabelas_Preco)
 
-        Dim FE_D_Busca As New IdealSoftDataGridColuna_Texto 'Declara
+        Dim FE_D_Busca As New JaltaRioDataGridColuna_Texto 'Declara
 
         FE_D_Busca.IsReadOnly = True
         FE_D_Busca.Header = "Código"
@@ -80,7 +80,7 @@ Public Class UC_Imprime_Preco_Geral_Campos_Impressao
         FE_D_Busca.Width = "80"
         Colunas_Busca_Tabela_Preco = FE_D_Busca
 
-        FE_D_Busca = New IdealSoftDataGridColuna_Texto 'Declara
+        FE_D_Busca = New JaltaRioDataGridColuna_Texto 'Declara
 
         FE_D_Busca.IsReadOnly = True
         FE_D_Busca.Header = "Nome"
@@ -92,7 +92,7 @@ Public Class UC_Imprime_Preco_Geral_Campos_Impressao
         FE_D_Busca.Width = "300"
         Colunas_Busca_Nome = FE_D_Busca
 
-        FE_D_Busca = New IdealSoftDataGridColuna_Texto 'Declara
+        FE_D_Busca = New JaltaRioDataGridColuna_Texto 'Declara
 
         FE_D_Busca.IsReadOnly = True
         FE_D_Busca.Header = "Tipo"
@@ -262,7 +262,7 @@ Public Class UC_Imprime_Preco_Geral_Campos_Impressao
         If Not TypeOf e.OriginalSource Is FrameworkElement Then Exit Sub
         ' This is the nearest ContentControl above the clicked element. If there is none, the
         ' click is ignored.
-        Dim BT_Selecionado As ContentControl = IdealSoft_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of ContentControl)(CType(e.OriginalSource, FrameworkElement), Nothing)
+        Dim BT_Selecionado As ContentControl = JaltaRio_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of ContentControl)(CType(e.OriginalSource, FrameworkElement), Nothing)
         If BT_Selecionado Is Nothing Then Exit Sub
 
         If BT_Selecionado.Name = "B_Ajuda_Localizacao" AndAlso (Ajuda_Localizacao Is Nothing OrElse Ajuda_Localizacao.Situacao = 1) Then

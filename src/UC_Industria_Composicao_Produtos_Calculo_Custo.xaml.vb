@@ -1,7 +1,7 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports IdealSoftControls
+Imports JaltaRioControls
 
 Partial Public Class UC_Industria_Composicao_Produtos_Calculo_Custo
 
@@ -11,7 +11,7 @@ Partial Public Class UC_Industria_Composicao_Produtos_Calculo_Custo
 
         ' Clicks while this tab's popup is open are ignored; a closed popup is discarded and
         ' rebuilt next click.
-        If Popup_Ajuda Is Nothing OrElse Popup_Ajuda.Situacao = IdealSoftPopup_Situacao.Fechado Then
+        If Popup_Ajuda Is Nothing OrElse Popup_Ajuda.Situacao = JaltaRioPopup_Situacao.Fechado Then
 
             Popup_Ajuda = New Ajuda_Calculo_Custo
             Popup_Ajuda.Mostrar(Me, B_Ajuda_Calculo_Custo, Nothing)

@@ -3,8 +3,8 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Controls.Primitives
 Imports System.Windows.Input
-Imports IdealSoftControls
-Imports IdealSoft_Funcoes
+Imports JaltaRioControls
+Imports JaltaRio_Funcoes
 Imports S9_Ambiente
 Imports S9_Classe_Dados
 Imports S9_Classes

@@ -3,7 +3,7 @@ Imports System.Data.Entity
 Imports System.Windows
 Imports System.Windows.Controls.Primitives
 
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 Imports S9_Classe_Dados
 Imports S9_Classes
 Imports S9_Utilitarios_Dados

@@ -1,7 +1,7 @@
 Imports S9_Classe_Dados
 Imports S9_Excecao
 Imports S9_Funcoes
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 
 Partial Public Class UC_Informacoes_Historico_Cobranca
 

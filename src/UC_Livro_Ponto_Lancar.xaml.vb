@@ -1,5 +1,5 @@
 Imports S9_DirtyChecker
-Imports IdealSoft_Classe_Dados
+Imports JaltaRio_Classe_Dados
 Imports S9_Classe_Dados
 Imports S9_Funcoes
 Imports System.Windows.Input
@@ -163,7 +163,7 @@ Public Class UC_Livro_Ponto_Lancar
         _DChecker.Forcar_Carregar(True)
     End Sub
 
-    Private Sub B_Gravar_Valida_Gravacao(sender As Object, e As IdealSoftControls.Valida_GravacaoEventArgs) Handles B_Gravar.Valida_Gravacao
+    Private Sub B_Gravar_Valida_Gravacao(sender As Object, e As JaltaRioControls.Valida_GravacaoEventArgs) Handles B_Gravar.Valida_Gravacao
 
         ' The save starts out flagged as failed, so any exception leaves it failed. The flag is
         ' cleared only after Gravar_Linha returns.
@@ -231,12 +231,12 @@ Public Class UC_Livro_Ponto_Lancar
     End Sub
 
 
-    Private Sub Funcionario_Codigo_Clicou_Lupa(sender As Object, e As IdealSoftControls.Clicou_LupaEventArgs) Handles Funcionario_Codigo.Clicou_Lupa
+    Private Sub Funcionario_Codigo_Clicou_Lupa(sender As Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles Funcionario_Codigo.Clicou_Lupa
         _Pesquisa_Funcionario = New Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, Funcionarios, Funcionarios, S9_Classes.Classe_Funcionarios, Tela_Funcionarios)("Funcionários - Busca", New String() {"Busca_Simples_Funcionarios", "Busca_Media_Funcionarios", "Busca_Completa_Funcionarios"}, "Estilo_Expander_Busca_Outros", "Estilo_Borda_Externa_Outros", "Nome", New Tela_Funcionarios_Busca_Filtro(), Nothing, Nothing, False, False, Nothing, "", "Últimos Acessados", Nothing, True, Nothing, False, S9_Ambiente.Ambiente.Versao_Shop.Normal, New S9_Classes.Classe_Funcionarios(False, False), Nothing, Nothing, "", Nothing)
 
         AddHandler _Pesquisa_Funcionario.Alterou_Template, AddressOf Alterou_Template_Funcionario
 
-        Dim Janela_Pai As Window = IdealSoft_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of System.Windows.Window)(Me)
+        Dim Janela_Pai As Window = JaltaRio_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of System.Windows.Window)(Me)
         Dim Elemento_Tela As FrameworkElement = Tela_Pai
         S9_Funcoes.Modulo_Animacoes.Animar_Altura(Elemento_Tela,
                                Elemento_Tela.ActualHeight,
@@ -244,7 +244,7 @@ Public Class UC_Livro_Ponto_Lancar
                                Nothing, 100, 0,
                                Sub()
                                    Elemento_Tela.Height = _Pesquisa_Funcionario.Altura_Minima
-                                   If TypeOf Janela_Pai Is IdealSoftControls.IdealSoftJanela_Host Then
+                                   If TypeOf Janela_Pai Is JaltaRioControls.JaltaRioJanela_Host Then
                                        ' The host window is resized only when it is an
                                        ' IdealSoftJanela_Host. Other windows keep their size.
                                        Janela_Pai.Width = _Pesquisa_Funcionario.Largura_Minima
@@ -260,9 +260,9 @@ Public Class UC_Livro_Ponto_Lancar
                                   ' animation ends.
                                   _Pesquisa_Funcionario.Opacity = 0
                                   _Pesquisa_Funcionario.Abrir_Selecao(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_em_Si, Senha_Valor, Funcionario_Codigo.Text, New Thickness(10), Funcionario_Codigo, False, True, True, True, True)
-                                  IdealSoft_Funcoes.Extensoes_Opacidade.Exibir(_Pesquisa_Funcionario, 100, 0, Nothing, True)
+                                  JaltaRio_Funcoes.Extensoes_Opacidade.Exibir(_Pesquisa_Funcionario, 100, 0, Nothing, True)
                                   Elemento_Tela.Width = _Pesquisa_Funcionario.Largura_Minima
-                                  If TypeOf Janela_Pai Is IdealSoftControls.IdealSoftJanela_Host Then
+                                  If TypeOf Janela_Pai Is JaltaRioControls.JaltaRioJanela_Host Then
                                       Janela_Pai.Height = _Pesquisa_Funcionario.Altura_Minima
                                   End If
                               End Sub, False)
@@ -275,7 +275,7 @@ Public Class UC_Livro_Ponto_Lancar
     Private Sub _Pesquisa_Funcionario_Terminou_Pesquisa(Cancelado As Boolean, Entidade_Selecionada As Funcionarios) Handles _Pesquisa_Funcionario.Terminou_Pesquisa
 
 
-        Dim Janela_Pai As Window = IdealSoft_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of System.Windows.Window)(Me)
+        Dim Janela_Pai As Window = JaltaRio_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of System.Windows.Window)(Me)
         Dim Elemento_Tela As FrameworkElement = Tela_Pai
 
         S9_Funcoes.Modulo_Animacoes.Animar_Altura(Elemento_Tela,

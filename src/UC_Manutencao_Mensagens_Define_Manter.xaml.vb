@@ -1,14 +1,14 @@
 Imports System.ComponentModel
 Imports System.Windows
 Imports System.Windows.Controls.Primitives
-Imports IdealSoftControls
-Imports IdealSoft_Classe_Dados
+Imports JaltaRioControls
+Imports JaltaRio_Classe_Dados
 Imports S9_Ambiente
 Imports S9_Classe_Dados
 Imports S9_Classes
 
 Public Class UC_Manutencao_Mensagens_Define_Manter
-    Inherits IdealSoftTela_Acoplavel
+    Inherits JaltaRioTela_Acoplavel
     Implements INotifyPropertyChanged
 
     Private _Tela_Pai As Tela_Manutencao_Mensagens

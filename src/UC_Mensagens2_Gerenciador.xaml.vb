@@ -1,5 +1,5 @@
 Imports System.Windows.Input
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 Imports S9_Funcoes
 
 Public Class UC_Mensagens2_Gerenciador

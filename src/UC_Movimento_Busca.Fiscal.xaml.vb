@@ -22,7 +22,7 @@ Partial Public Class UC_Movimento_Busca_Botoes_Adicionais_Fiscal
         Get
             ' The parent search screen is looked up in the logical tree on first read and cached.
             ' If none is found, the field stays Nothing and every later read searches again.
-            If _Tela_Pai Is Nothing Then _Tela_Pai = IdealSoft_Funcoes.Arvore_Logica.Localiza_Logical_Parent(Of S9_Telas.Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Movimento, S9_Classe_Dados.View_Movimento_Pesquisa, S9_Classes.Classe_Movimento_Saida_Tela_Saida_Fiscal, S9_Telas.Tela_Movimento_Saida_Fiscal))(Me, Nothing)
+            If _Tela_Pai Is Nothing Then _Tela_Pai = JaltaRio_Funcoes.Arvore_Logica.Localiza_Logical_Parent(Of S9_Telas.Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Movimento, S9_Classe_Dados.View_Movimento_Pesquisa, S9_Classes.Classe_Movimento_Saida_Tela_Saida_Fiscal, S9_Telas.Tela_Movimento_Saida_Fiscal))(Me, Nothing)
 
             Return _Tela_Pai
         End Get
@@ -47,7 +47,7 @@ Partial Public Class UC_Movimento_Busca_Botoes_Adicionais_Fiscal
         Else
             ' Only a selected pre-sale row shows the cancel button. Having no selection, or any
             ' other operation type, hides it.
-            If Tela_Pai.Item_Selecionado IsNot Nothing AndAlso Tela_Pai.Item_Selecionado.Tipo_Operacao = IdealSoft_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Saida.Pre_Venda) Then
+            If Tela_Pai.Item_Selecionado IsNot Nothing AndAlso Tela_Pai.Item_Selecionado.Tipo_Operacao = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Saida.Pre_Venda) Then
                 B_Cancelar_PV.Visibility = Visibility.Visible
             Else
                 B_Cancelar_PV.Visibility = Visibility.Collapsed
@@ -74,7 +74,7 @@ Public Class UC_Movimento_Busca_Filtro_Basico_Entrada_Fiscal
 
         ' Children(0) is the grid added just above only while the host starts empty. Only check
         ' boxes placed directly in its first StackPanel are filtered.
-        For Each T As IdealSoftControls.IdealSoftCheckBox In IdealSoft_Funcoes.Arvore_Logica.Localiza_Logical_Child(Of System.Windows.Controls.StackPanel)(Grid_Host_Tipo_Op.Children(0), Nothing).Children.OfType(Of IdealSoftControls.IdealSoftCheckBox)()
+        For Each T As JaltaRioControls.JaltaRioCheckBox In JaltaRio_Funcoes.Arvore_Logica.Localiza_Logical_Child(Of System.Windows.Controls.StackPanel)(Grid_Host_Tipo_Op.Children(0), Nothing).Children.OfType(Of JaltaRioControls.JaltaRioCheckBox)()
             Select Case T.Name
                 Case "Tipo_Operacao_Compra", "Tipo_Operacao_Entrada_Ajuste_Estoque", "Tipo_Operacao_Devolucao_Cliente"
                     T.Visibility = Visibility.Visible
@@ -102,7 +102,7 @@ Public Class UC_Movimento_Busca_Filtro_Basico_Saida_Fiscal(Of Controlador As {S9
     Protected Overrides Sub Inicializa_Grid_Tipos_Operacoes()
         Grid_Host_Tipo_Op.Children.Add(FindResource("Grid_Tipos_Operacoes_Saida"))
 
-        For Each T As IdealSoftControls.IdealSoftCheckBox In IdealSoft_Funcoes.Arvore_Logica.Localiza_Logical_Child(Of System.Windows.Controls.StackPanel)(Grid_Host_Tipo_Op.Children(0), Nothing).Children.OfType(Of IdealSoftControls.IdealSoftCheckBox)()
+        For Each T As JaltaRioControls.JaltaRioCheckBox In JaltaRio_Funcoes.Arvore_Logica.Localiza_Logical_Child(Of System.Windows.Controls.StackPanel)(Grid_Host_Tipo_Op.Children(0), Nothing).Children.OfType(Of JaltaRioControls.JaltaRioCheckBox)()
             Select Case T.Name
                 Case "Tipo_Operacao_Pre_Venda"
                     T.Visibility = Visibility.Visible

@@ -67,7 +67,7 @@ Partial Class MovementSearchControl
 
             If _TL Is Nothing Then
 
-                _TL = IdealSoft_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of Tela_Expedicao_Lancamento_Series_Lotes)(Me, Nothing)
+                _TL = JaltaRio_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of Tela_Expedicao_Lancamento_Series_Lotes)(Me, Nothing)
 
             End If
 
@@ -170,7 +170,7 @@ Partial Class MovementSearchControl
 
 #Region "Controlador"
 
-    Private Sub _Controlador_Movimento_Pesquisa_Concluida(sender As Object, e As IdealSoft_Classe_Dados.Pesquisa_ConcluidaEventArgs) Handles _Controlador_Movimento.Pesquisa_Concluida
+    Private Sub _Controlador_Movimento_Pesquisa_Concluida(sender As Object, e As JaltaRio_Classe_Dados.Pesquisa_ConcluidaEventArgs) Handles _Controlador_Movimento.Pesquisa_Concluida
 
         e.Handled = True
 
@@ -366,7 +366,7 @@ Partial Class MovementSearchControl
 
         ' The entry/exit code is read once into a local, so the query expression compares against
         ' a plain string.
-        Dim E_S As String = IdealSoft_Funcoes.Ex_Enumeradores.Ler_Codigo(Controlador_Movimento.Entrada_Saida_Enum)
+        Dim E_S As String = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Controlador_Movimento.Entrada_Saida_Enum)
 
         Dim Expressao As Expressions.Expression(Of Func(Of Operacoes, Boolean))
 

@@ -25,7 +25,7 @@ Public Class UC_Movimento_Busca_Filtro_Cabecalho_Entrada
     Private Sub B_Ajuda_Entrada_Doc_Fiscal_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles B_Ajuda_Entrada_Doc_Fiscal.Click
         ' Keeps a single help popup. A new one opens only when none exists or the last one was
         ' closed; clicks while it is open do nothing.
-        If Ajuda_Entrada_Doc_Fiscal Is Nothing OrElse Ajuda_Entrada_Doc_Fiscal.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Fechado Then
+        If Ajuda_Entrada_Doc_Fiscal Is Nothing OrElse Ajuda_Entrada_Doc_Fiscal.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechado Then
             Ajuda_Entrada_Doc_Fiscal = New Ajuda_Entrada_Doc_Fiscal_Entrada
             Ajuda_Entrada_Doc_Fiscal.Mostrar(Me, Me.B_Ajuda_Entrada_Doc_Fiscal)
         End If

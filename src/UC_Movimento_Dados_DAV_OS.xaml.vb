@@ -3,7 +3,7 @@ Imports S9_DirtyChecker
 Imports S9_Classes
 
 Public Class UC_Movimento_Dados_DAV_OS
-    Inherits IdealSoftControls.IdealSoftTela_Acoplavel
+    Inherits JaltaRioControls.JaltaRioTela_Acoplavel
 
     Public Event Gravou()
     Public Event Cancelou()

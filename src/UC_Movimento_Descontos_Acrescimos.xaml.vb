@@ -1,7 +1,7 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 Imports S9_Ambiente
 Imports S9_Classe_Dados
 Imports S9_Classes
@@ -357,7 +357,7 @@ Partial Public Class UC_Movimento_Descontos_Acrescimos
         ' The popup is kept between clicks. A new one is created only when none exists or the
         ' previous one is closing, so repeated clicks do not stack popups.
         Static Controle As Tela_Ajuda_Desconto_Total_Final
-        If Controle Is Nothing OrElse Controle.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Fechando Then
+        If Controle Is Nothing OrElse Controle.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechando Then
             Controle = New Tela_Ajuda_Desconto_Total_Final
             Controle.Mostrar(Me, B_Ajuda_Total_Final)
         End If

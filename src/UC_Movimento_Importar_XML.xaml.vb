@@ -8,8 +8,8 @@ Imports S9_Classe_Dados
 Imports S9_Funcoes
 Imports S9_Ambiente
 Imports S9_Excecao
-Imports IdealSoft_Funcoes
-Imports IdealSoftControls
+Imports JaltaRio_Funcoes
+Imports JaltaRioControls
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
@@ -53,8 +53,8 @@ Public Class UC_Movimento_Importar_XML
 
     Private WithEvents _Pesquisa_Prod_Serv_Avancada As Tela_Busca_ProdServ_Avancada
 
-    Private WithEvents _Scroll_Produtos As IdealSoftDataGridScrollViewer
-    Private WithEvents _Scroll_Produtos_Encontrados As IdealSoftDataGridScrollViewer
+    Private WithEvents _Scroll_Produtos As JaltaRioDataGridScrollViewer
+    Private WithEvents _Scroll_Produtos_Encontrados As JaltaRioDataGridScrollViewer
     ''' <summary>
     ''' Re-entrancy guard for scroll mirroring. Moving one grid's offset raises ScrollChanged on the
     ''' other, and without this guard the two handlers would keep calling each other.
@@ -272,7 +272,7 @@ Public Class UC_Movimento_Importar_XML
         ' popups.
         Static _importHelpPanel As Ajuda_Importar_Xml_Movimento
 
-        If _importHelpPanel Is Nothing OrElse _importHelpPanel.Situacao = IdealSoftPopup_Situacao.Fechando Then
+        If _importHelpPanel Is Nothing OrElse _importHelpPanel.Situacao = JaltaRioPopup_Situacao.Fechando Then
 
             _importHelpPanel = New Ajuda_Importar_Xml_Movimento
             _importHelpPanel.Mostrar(Me, Me.B_Ajuda_Importar_XML)
@@ -583,13 +583,13 @@ Public Class UC_Movimento_Importar_XML
     ''' </summary>
     Private Sub B_Acao_Produto_Click(sender As Object, e As RoutedEventArgs)
         'Se o tipo do sender não for um botão, não faz nada
-        If TypeOf e.OriginalSource IsNot IdealSoftButton Then Exit Sub
+        If TypeOf e.OriginalSource IsNot JaltaRioButton Then Exit Sub
 
         'Define uma variável de controlador de produto baseado na enviada
         Dim _Controlador As New Classe_View_Movimento_Prod_Serv_Importacao_Xml
 
         'Define um elemento como o elemento enviado (Button)
-        Dim _Elemento As IdealSoftButton = e.OriginalSource
+        Dim _Elemento As JaltaRioButton = e.OriginalSource
 
         'Pega o controlador do elemento
         _Controlador = CType(_Elemento.DataContext, Classe_View_Movimento_Prod_Serv_Importacao_Xml)
@@ -631,10 +631,10 @@ Public Class UC_Movimento_Importar_XML
     Private Sub Menu_Item_Click(sender As Object, e As RoutedEventArgs)
 
         'Se o tipo do sender não for um item de menu, não faz nada
-        If TypeOf e.OriginalSource IsNot IdealSoftMenuItem Then Exit Sub
+        If TypeOf e.OriginalSource IsNot JaltaRioMenuItem Then Exit Sub
 
         'Define um elemento como o elemento enviado (MenuItem)
-        Dim _Elemento As IdealSoftMenuItem = e.OriginalSource
+        Dim _Elemento As JaltaRioMenuItem = e.OriginalSource
 
         'Pega o controlador do elemento
         Dim _Controlador As Classe_View_Movimento_Prod_Serv_Importacao_Xml = CType(_Elemento.DataContext, Classe_View_Movimento_Prod_Serv_Importacao_Xml)
@@ -659,13 +659,13 @@ Public Class UC_Movimento_Importar_XML
     Private Sub Menu_Click(sender As Object, e As RoutedEventArgs)
 
         'Se o tipo do sender não for um item de menu, não faz nada
-        If TypeOf e.OriginalSource IsNot IdealSoftMenuItem Then Exit Sub
+        If TypeOf e.OriginalSource IsNot JaltaRioMenuItem Then Exit Sub
 
         'Define uma variável de controlador de produto baseado na enviada
         Dim _Controlador As New Classe_View_Movimento_Prod_Serv_Importacao_Xml
 
         'Define um elemento como o elemento enviado (MenuItem)
-        Dim _Elemento As IdealSoftMenuItem = e.OriginalSource
+        Dim _Elemento As JaltaRioMenuItem = e.OriginalSource
 
         'Pega o controlador do elemento
         _Controlador = CType(_Elemento.DataContext, Classe_View_Movimento_Prod_Serv_Importacao_Xml)
@@ -738,13 +738,13 @@ Public Class UC_Movimento_Importar_XML
         If _Buscando_Prod_Serv Then Exit Sub
 
         'Se o tipo do sender não for uma caixinha de texto, não faz nada
-        If TypeOf e.OriginalSource IsNot IdealSoftTextBox Then Exit Sub
+        If TypeOf e.OriginalSource IsNot JaltaRioTextBox Then Exit Sub
 
         'Define uma variável de controlador de produto baseado na enviada
         Dim _Controlador As New Classe_View_Movimento_Prod_Serv_Importacao_Xml
 
         'Define um elemento como o elemento enviado (TextBox)
-        With CType(e.OriginalSource, IdealSoftTextBox)
+        With CType(e.OriginalSource, JaltaRioTextBox)
 
             'Pega o controlador do elemento
             _Controlador = CType(.DataContext, Classe_View_Movimento_Prod_Serv_Importacao_Xml)
@@ -757,7 +757,7 @@ Public Class UC_Movimento_Importar_XML
 
         Dim Linha_Localizada As Funcoes_Util_Dados.Retorno_Encontra_Produto
         'Vai ao database e verifica se o dado que está sendo digitado existe no mesmo
-        Dim Texto_Produto As String = CType(e.OriginalSource, IdealSoftTextBox).Text
+        Dim Texto_Produto As String = CType(e.OriginalSource, JaltaRioTextBox).Text
 
         Try
             Linha_Localizada = Controlador_Movimento.Controlador_Importacao_XML.Pesquisa_Produto(Texto_Produto)
@@ -779,16 +779,16 @@ Public Class UC_Movimento_Importar_XML
             ' The dialog below takes focus from the text box. Without this flag that LostFocus
             ' would run Pesquisa_Produto again and raise the same exception.
             _Desabilitar_Lost_Focus = True
-            Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", ex_Codigo_Incompleto_Edicao.Message, dlg:=CType(e.OriginalSource, IdealSoftTextBox))
+            Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", ex_Codigo_Incompleto_Edicao.Message, dlg:=CType(e.OriginalSource, JaltaRioTextBox))
         Catch ex_Codigo_Incompleto_Grade As Excecoes.Movimento.Codigo_Incompleto_Grade
             ' Same for an incomplete variant code, typed as Grade so the grades menu and the Up
             ' key apply.
             Adiciona_Novo_Item(_Controlador, ex_Codigo_Incompleto_Grade.Ordem_Prod_Serv, Texto_Produto, ex_Codigo_Incompleto_Grade.Nome_Prod_Serv, Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Grade))
             _Controlador.Selecionado.Mensagem_Atencao = ex_Codigo_Incompleto_Grade.Message
             _Desabilitar_Lost_Focus = True
-            Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", ex_Codigo_Incompleto_Grade.Message, dlg:=CType(e.OriginalSource, IdealSoftTextBox))
+            Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", ex_Codigo_Incompleto_Grade.Message, dlg:=CType(e.OriginalSource, JaltaRioTextBox))
         Catch ex As Exception
-            Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Erro", ex.Message, dlg:=CType(e.OriginalSource, IdealSoftTextBox))
+            Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Erro", ex.Message, dlg:=CType(e.OriginalSource, JaltaRioTextBox))
         End Try
 
 
@@ -798,13 +798,13 @@ Public Class UC_Movimento_Importar_XML
 
         Try
             'Se o tipo do sender não for uma caixinha de texto, não faz nada
-            If TypeOf e.OriginalSource IsNot IdealSoftTextBox Then Exit Sub
+            If TypeOf e.OriginalSource IsNot JaltaRioTextBox Then Exit Sub
 
             'Define uma variável de controlador de produto baseado na enviada
             Dim _Controlador As New Classe_View_Movimento_Prod_Serv_Importacao_Xml
 
             'Define um elemento como o elemento enviado (TextBox)
-            Dim _Elemento As IdealSoftTextBox = e.OriginalSource
+            Dim _Elemento As JaltaRioTextBox = e.OriginalSource
 
             'Pega o controlador do elemento
             _Controlador = CType(_Elemento.DataContext, Classe_View_Movimento_Prod_Serv_Importacao_Xml)
@@ -858,7 +858,7 @@ Public Class UC_Movimento_Importar_XML
         Try
 
             Dim _Controlador As New Classe_View_Movimento_Prod_Serv_Importacao_Xml
-            Dim _elemento As IdealSoftTextBox = e.OriginalSource
+            Dim _elemento As JaltaRioTextBox = e.OriginalSource
 
             _Controlador = CType(_elemento.DataContext, Classe_View_Movimento_Prod_Serv_Importacao_Xml)
 

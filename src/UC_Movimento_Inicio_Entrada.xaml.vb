@@ -1,4 +1,4 @@
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 
 Public Class UC_Movimento_Inicio_Entrada
     Inherits UC_Movimento_Inicio(Of S9_Classes.Movimento_Item_Entrada, S9_Classes.Classe_Movimento_Item_Entrada_Tela_Entrada, S9_Classes.Classe_Movimento_Entrada_Tela_Entrada, S9_Classes.Classe_Operacoes_Movimento_Entrada)

@@ -1,4 +1,4 @@
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 Imports S9_Classes
 
 Public Class UC_Movimento_Inicio_Fiscal

@@ -11,7 +11,7 @@ Public Class UC_Movimento_Ordem_Servico_Manutencao_Configuracoes_Geral
         Static Ajuda_Caract_Campos_Detalhes_Manut As Ajuda_Caract_Campos_Detalhes_Manut
 
         If Ajuda_Caract_Campos_Detalhes_Manut Is Nothing OrElse
-           Ajuda_Caract_Campos_Detalhes_Manut.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Fechando Then
+           Ajuda_Caract_Campos_Detalhes_Manut.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechando Then
 
             Ajuda_Caract_Campos_Detalhes_Manut = New Ajuda_Caract_Campos_Detalhes_Manut
             Ajuda_Caract_Campos_Detalhes_Manut.Mostrar(Me, B_Ajuda_Caract_Campos_Detalhes_Manut)

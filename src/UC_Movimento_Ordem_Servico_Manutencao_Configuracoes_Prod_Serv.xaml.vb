@@ -1,6 +1,6 @@
 Imports S9_Classe_Dados
 Imports S9_Classes.Classe_Saida_Tela_Ordem_Servico
-Imports IdealSoftControls
+Imports JaltaRioControls
 
 ''' <summary>
 ''' Holds only the parent reference; the price table combos are declared in XAML.

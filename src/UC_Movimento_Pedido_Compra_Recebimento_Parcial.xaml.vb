@@ -60,10 +60,10 @@ Public Class UC_Movimento_Pedido_Compra_Recebimento_Parcial
     ''' Swaps the cell template so the highlighted part (code or name) matches the sorted member.
     ''' Size and colour are checked only for template columns.
     ''' </summary>
-    Private Sub DataGrid_Resultados_Alterou_Ordenacao(ByVal coluna As Object, e As IdealSoftControls.Alterou_OrdenacaoEventArgs) Handles Lista_Prod_Serv.Alterou_Ordenacao
-        If TypeOf (e.Coluna) Is IdealSoftControls.IdealSoftDataGridColuna_Template Then
-            Dim Coluna_Template As IdealSoftControls.IdealSoftDataGridColuna_Template
-            Coluna_Template = DirectCast(e.Coluna, IdealSoftControls.IdealSoftDataGridColuna_Template)
+    Private Sub DataGrid_Resultados_Alterou_Ordenacao(ByVal coluna As Object, e As JaltaRioControls.Alterou_OrdenacaoEventArgs) Handles Lista_Prod_Serv.Alterou_Ordenacao
+        If TypeOf (e.Coluna) Is JaltaRioControls.JaltaRioDataGridColuna_Template Then
+            Dim Coluna_Template As JaltaRioControls.JaltaRioDataGridColuna_Template
+            Coluna_Template = DirectCast(e.Coluna, JaltaRioControls.JaltaRioDataGridColuna_Template)
             If Coluna_Template.Header = "Produto" Then
                 If e.SortMemberPath = "Linha_Banco_Dados.Codigo" Then
                     Coluna_Template.CellTemplate = FindResource("Template_Produto_Destaque_Codigo")
@@ -146,7 +146,7 @@ Public Class UC_Movimento_Pedido_Compra_Recebimento_Parcial
         Alterar_Quantidade_Prod_Serv(S9_Classes.Classe_Movimento_Pedido_Compra_Recebimento_Parcial.Atribuir_Quantidade_Pedido_Compra.Quantidade_Zero)
     End Sub
 
-    Private Sub Busca_Operacao_Clicou_Lupa(sender As Object, e As IdealSoftControls.Clicou_LupaEventArgs) Handles Busca_Operacao.Clicou_Lupa
+    Private Sub Busca_Operacao_Clicou_Lupa(sender As Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles Busca_Operacao.Clicou_Lupa
         Controlador.Detalhe_Operacao.Selecionar(Tela_Raiz_Pedido_Compra_Entrega, Tela_Em_Si_Pedido_Compra_Entrega, "Operações de Entrada - Busca", Busca_Operacao, Nothing, "", Nothing, Nothing, Nothing, "", Nothing, Nothing, Nothing, Busca_Operacao, False, False, S9_Ambiente.Ambiente.Estilo_Borda_Fundo_Modulos.Padrao, Nothing, 0, True, True, True, "")
     End Sub
 

@@ -1,7 +1,7 @@
 Imports System.Threading.Tasks
 Imports System.Windows
 Imports System.Windows.Controls
-Imports IdealSoft_Funcoes.Ex_Enumeradores
+Imports JaltaRio_Funcoes.Ex_Enumeradores
 Imports S9_Ambiente
 Imports S9_Classe_Dados
 Imports S9_Classes

@@ -1,7 +1,7 @@
 Imports S9_Classes
 Imports S9_Funcoes
 Imports S9_Classe_Dados
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports GrapeCity.ActiveReports
 Imports S9_Ambiente
 Imports System.Windows.Controls

@@ -1,5 +1,5 @@
 Imports S9_Classes
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports S9_Funcoes
 Imports S9_Classe_Dados
 Imports GrapeCity.ActiveReports

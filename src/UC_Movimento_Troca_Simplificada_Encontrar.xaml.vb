@@ -1,15 +1,15 @@
 Imports System.ComponentModel
 Imports S9_Classe_Dados
 Imports S9_Classes
-Imports IdealSoft_Classe_Dados
+Imports JaltaRio_Classe_Dados
 Imports S9_Funcoes
 Imports S9_Ambiente
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 Imports System.Windows.Controls
 Imports System.Windows
 Imports System.Reflection
 Imports System.Windows.Media.Animation
-Imports IdealSoftControls
+Imports JaltaRioControls
 
 ''' <summary>
 ''' Side panel for picking past sales. It keeps its own search controller, separate from the

@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 Imports System.Windows.Controls
 Imports System.Windows
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 
 Public Class UC_Movimento_Troca_Simplificada_Lancar
 

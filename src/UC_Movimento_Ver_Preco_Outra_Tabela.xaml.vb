@@ -1,8 +1,8 @@
 Imports System.ComponentModel
 Imports System.Windows
 Imports System.Windows.Input
-Imports IdealSoftControls
-Imports IdealSoft_Funcoes
+Imports JaltaRioControls
+Imports JaltaRio_Funcoes
 Imports S9_Ambiente
 Imports S9_Classe_Dados
 Imports S9_Classes
@@ -484,7 +484,7 @@ Fecha_Tela:
 
     Private Sub TextBox_Quantidade_Parcelas_Valor_Changed(sender As Object, e As RoutedEventArgs) Handles TextBox_Quantidade_Parcelas.Valor_Changed
 
-        Me.TextBox_Quantidade_Parcelas.GetBindingExpression(IdealSoftTextBoxNumerico.ValorProperty).UpdateSource()
+        Me.TextBox_Quantidade_Parcelas.GetBindingExpression(JaltaRioTextBoxNumerico.ValorProperty).UpdateSource()
 
         Valida_Quantidade(Quantidade_Parcelas)
 
@@ -494,13 +494,13 @@ Fecha_Tela:
 
         ' The binding expression can be Nothing, for example before bindings are applied.
         ' UpdateSource would then fail, so the handler exits.
-        If Me.TextBox_Quantidade_Parcelas_Nova_Tabela.GetBindingExpression(IdealSoftTextBoxNumerico.ValorProperty) Is Nothing Then
+        If Me.TextBox_Quantidade_Parcelas_Nova_Tabela.GetBindingExpression(JaltaRioTextBoxNumerico.ValorProperty) Is Nothing Then
 
             Exit Sub
 
         End If
 
-        Me.TextBox_Quantidade_Parcelas_Nova_Tabela.GetBindingExpression(IdealSoftTextBoxNumerico.ValorProperty).UpdateSource()
+        Me.TextBox_Quantidade_Parcelas_Nova_Tabela.GetBindingExpression(JaltaRioTextBoxNumerico.ValorProperty).UpdateSource()
 
         Valida_Quantidade_Nova_Tabela(Quantidade_Parcelas_Nova_Tabela)
 

@@ -1,6 +1,6 @@
 Imports System.Windows
 Imports System.Windows.Controls
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 Imports S9_Funcoes
 Imports S9_Classes
 Imports S9_Classe_Dados

@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 Imports S9_Classes
 Imports S9_Funcoes
-Imports IdealSoft_Funcoes.Arvore_Visual
+Imports JaltaRio_Funcoes.Arvore_Visual
 
 Public Class VerificarImpostosXml
 

@@ -9,7 +9,7 @@ Public Class UC_Operacoes_Avancado
         Static Ajuda_Confirmar_Entrada As Ajuda_Confirmar_Entrada_Op_Entrada
         ' Static keeps the last pop-up per control instance; a new one opens only when none is
         ' showing or it was closed, so repeated clicks never stack pop-ups.
-        If Ajuda_Confirmar_Entrada Is Nothing OrElse Ajuda_Confirmar_Entrada.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Fechado Then
+        If Ajuda_Confirmar_Entrada Is Nothing OrElse Ajuda_Confirmar_Entrada.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechado Then
             Ajuda_Confirmar_Entrada = New Ajuda_Confirmar_Entrada_Op_Entrada
             Ajuda_Confirmar_Entrada.Mostrar(Me, Me.B_Ajuda_Confirmar_Entrada, Nothing)
         End If
@@ -17,7 +17,7 @@ Public Class UC_Operacoes_Avancado
 
     Private Sub B_Ajuda_Gravar_Preco_Venda_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Ajuda_Gravar_Preco_Venda.MouseUp
         Static Ajuda_Gravar_Preco_Venda As Ajuda_Gravar_Preco_Venda_Op_Entrada
-        If Ajuda_Gravar_Preco_Venda Is Nothing OrElse Ajuda_Gravar_Preco_Venda.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Fechado Then
+        If Ajuda_Gravar_Preco_Venda Is Nothing OrElse Ajuda_Gravar_Preco_Venda.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechado Then
             Ajuda_Gravar_Preco_Venda = New Ajuda_Gravar_Preco_Venda_Op_Entrada
             Ajuda_Gravar_Preco_Venda.Mostrar(Me, Me.B_Ajuda_Gravar_Preco_Venda, Nothing)
         End If

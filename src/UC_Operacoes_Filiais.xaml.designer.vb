@@ -26,7 +26,7 @@ Partial Public Class UC_Operacoes_Filiais
     
     #ExternalSource("..\..\..\..\Configuracoes\Operacoes\Entrada Saida\UC_Operacoes_Filiais.xaml",94)
     <System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1823:AvoidUnusedPrivateFields")>  _
-    Friend WithEvents Filiais_Permitidas As IdealSoftControls.IdealSoftCheckBox
+    Friend WithEvents Filiais_Permitidas As JaltaRioControls.JaltaRioCheckBox
     
     #End ExternalSource
     
@@ -40,21 +40,21 @@ Partial Public Class UC_Operacoes_Filiais
     
     #ExternalSource("..\..\..\..\Configuracoes\Operacoes\Entrada Saida\UC_Operacoes_Filiais.xaml",136)
     <System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1823:AvoidUnusedPrivateFields")>  _
-    Friend WithEvents Lista_Permitido As IdealSoftControls.IdealSoftListBox
+    Friend WithEvents Lista_Permitido As JaltaRioControls.JaltaRioListBox
     
     #End ExternalSource
     
     
     #ExternalSource("..\..\..\..\Configuracoes\Operacoes\Entrada Saida\UC_Operacoes_Filiais.xaml",140)
     <System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1823:AvoidUnusedPrivateFields")>  _
-    Friend WithEvents B_Adicionar_Filial As IdealSoftControls.IdealSoftButton
+    Friend WithEvents B_Adicionar_Filial As JaltaRioControls.JaltaRioButton
     
     #End ExternalSource
     
     
     #ExternalSource("..\..\..\..\Configuracoes\Operacoes\Entrada Saida\UC_Operacoes_Filiais.xaml",148)
     <System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1823:AvoidUnusedPrivateFields")>  _
-    Friend WithEvents B_Apagar_Filial As IdealSoftControls.IdealSoftButton
+    Friend WithEvents B_Apagar_Filial As JaltaRioControls.JaltaRioButton
     
     #End ExternalSource
     
@@ -99,7 +99,7 @@ Partial Public Class UC_Operacoes_Filiais
             Return
         End If
         If (connectionId = 4) Then
-            Me.Filiais_Permitidas = CType(target,IdealSoftControls.IdealSoftCheckBox)
+            Me.Filiais_Permitidas = CType(target,JaltaRioControls.JaltaRioCheckBox)
             Return
         End If
         If (connectionId = 5) Then
@@ -107,15 +107,15 @@ Partial Public Class UC_Operacoes_Filiais
             Return
         End If
         If (connectionId = 6) Then
-            Me.Lista_Permitido = CType(target,IdealSoftControls.IdealSoftListBox)
+            Me.Lista_Permitido = CType(target,JaltaRioControls.JaltaRioListBox)
             Return
         End If
         If (connectionId = 7) Then
-            Me.B_Adicionar_Filial = CType(target,IdealSoftControls.IdealSoftButton)
+            Me.B_Adicionar_Filial = CType(target,JaltaRioControls.JaltaRioButton)
             Return
         End If
         If (connectionId = 8) Then
-            Me.B_Apagar_Filial = CType(target,IdealSoftControls.IdealSoftButton)
+            Me.B_Apagar_Filial = CType(target,JaltaRioControls.JaltaRioButton)
             Return
         End If
         Me._contentLoaded = true

@@ -6,9 +6,9 @@ Imports S9_Funcoes.Dialogo
 Imports S9_Funcoes
 Imports S9_Recursos
 Imports S9_Utilitarios_Dados
-Imports IdealSoftControls
-Imports IdealSoft_Funcoes
-Imports IdealSoft_Funcoes.Opacidade
+Imports JaltaRioControls
+Imports JaltaRio_Funcoes
+Imports JaltaRio_Funcoes.Opacidade
 Imports System.Windows.Media.Animation
 Imports System.Data.Entity
 

@@ -17,7 +17,7 @@ Public Class UC_Operacoes_Fiscal
         ' the last one is no longer open; repeated clicks never stack popups.
         Static Ajuda_Serie_Nota As Ajuda_Serie_Nota_Scan_Op_Saida
 
-        If Ajuda_Serie_Nota Is Nothing OrElse Ajuda_Serie_Nota.Situacao <> IdealSoftControls.IdealSoftPopup_Situacao.Aberto Then
+        If Ajuda_Serie_Nota Is Nothing OrElse Ajuda_Serie_Nota.Situacao <> JaltaRioControls.JaltaRioPopup_Situacao.Aberto Then
             Ajuda_Serie_Nota = New Ajuda_Serie_Nota_Scan_Op_Saida
             'Centraliza Popup
             Ajuda_Serie_Nota.Mostrar(Me, B_Ajuda_Serie_Nota_Scan, Nothing)
@@ -27,7 +27,7 @@ Public Class UC_Operacoes_Fiscal
     Private Sub B_Ajuda_Serie_Nota_Scan_Entrada_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Ajuda_Serie_Nota_Scan_Entrada.MouseUp
         Static Ajuda_Serie_Nota As Ajuda_Serie_Nota_Scan_Op_Entrada
 
-        If Ajuda_Serie_Nota Is Nothing OrElse Ajuda_Serie_Nota.Situacao <> IdealSoftControls.IdealSoftPopup_Situacao.Aberto Then
+        If Ajuda_Serie_Nota Is Nothing OrElse Ajuda_Serie_Nota.Situacao <> JaltaRioControls.JaltaRioPopup_Situacao.Aberto Then
             Ajuda_Serie_Nota = New Ajuda_Serie_Nota_Scan_Op_Entrada
             'Centraliza Popup
             Ajuda_Serie_Nota.Mostrar(Me, B_Ajuda_Serie_Nota_Scan, Nothing)
@@ -37,7 +37,7 @@ Public Class UC_Operacoes_Fiscal
     Private Sub B_Ajuda_CFPS_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Ajuda_CFPS.MouseUp
         Static Ajuda_ As Ajuda_CFPS_Operacoes_Fiscal
 
-        If Ajuda_ Is Nothing OrElse Ajuda_.Situacao <> IdealSoftControls.IdealSoftPopup_Situacao.Aberto Then
+        If Ajuda_ Is Nothing OrElse Ajuda_.Situacao <> JaltaRioControls.JaltaRioPopup_Situacao.Aberto Then
             Ajuda_ = New Ajuda_CFPS_Operacoes_Fiscal
             'Centraliza Popup
             Ajuda_.Mostrar(Me, B_Ajuda_CFPS, Nothing)
@@ -47,7 +47,7 @@ Public Class UC_Operacoes_Fiscal
     Private Sub B_Ajuda_Dados_Sintegra_Entrada_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Ajuda_Dados_Sintegra_Entrada.MouseUp
         Static Ajuda_ As Ajuda_Dados_Sintegra_Op_Entrada
 
-        If Ajuda_ Is Nothing OrElse Ajuda_.Situacao <> IdealSoftControls.IdealSoftPopup_Situacao.Aberto Then
+        If Ajuda_ Is Nothing OrElse Ajuda_.Situacao <> JaltaRioControls.JaltaRioPopup_Situacao.Aberto Then
             Ajuda_ = New Ajuda_Dados_Sintegra_Op_Entrada
             'Centraliza Popup
             Ajuda_.Mostrar(Me, B_Ajuda_Dados_Sintegra, Nothing)

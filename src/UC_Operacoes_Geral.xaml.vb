@@ -1,15 +1,15 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports IdealSoft_Classe_Dados
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Classe_Dados
+Imports JaltaRio_Funcoes
 Imports S9_Ambiente
 Imports S9_Classe_Dados
 Imports S9_Dirty_Checker
 Imports S9_Excecao.Excecoes
 Imports S9_Funcoes
 Imports S9_Recursos
-Imports IdealSoftControls
+Imports JaltaRioControls
 
 ''' <summary>
 ''' Interaction logic for UC_Operacoes_Geral.xaml
@@ -120,7 +120,7 @@ Partial Public Class UC_Operacoes_Geral
 
         ' A new popup is created only when none exists or the last one is closed, so repeated
         ' clicks do not stack popups.
-        If _Ajuda_Plano_Contas Is Nothing OrElse _Ajuda_Plano_Contas.Situacao = IdealSoftPopup_Situacao.Fechado Then _
+        If _Ajuda_Plano_Contas Is Nothing OrElse _Ajuda_Plano_Contas.Situacao = JaltaRioPopup_Situacao.Fechado Then _
             _Ajuda_Plano_Contas = New Ajuda_Plano_Contas() : _Ajuda_Plano_Contas.Mostrar(Me, B_Ajuda_Plano_Contas)
 
     End Sub
@@ -230,7 +230,7 @@ Partial Public Class UC_Operacoes_Geral
     Private _Ajuda_Importa_XML_Entrada As Ajuda_Importa_Xml
     Private Sub B_Ajuda_Importa_XML_Entrada_MouseUp(sender As Object, e As Windows.Input.MouseButtonEventArgs) Handles B_Ajuda_Importa_XML_Entrada.MouseUp
 
-        If _Ajuda_Importa_XML_Entrada Is Nothing OrElse _Ajuda_Importa_XML_Entrada.Situacao = IdealSoftPopup_Situacao.Fechado Then
+        If _Ajuda_Importa_XML_Entrada Is Nothing OrElse _Ajuda_Importa_XML_Entrada.Situacao = JaltaRioPopup_Situacao.Fechado Then
             _Ajuda_Importa_XML_Entrada = New Ajuda_Importa_Xml
             _Ajuda_Importa_XML_Entrada.Mostrar(Me, B_Ajuda_Importa_XML_Entrada)
 
@@ -241,7 +241,7 @@ Partial Public Class UC_Operacoes_Geral
     Private _Ajuda_Dados_Importacao_Saida As Ajuda_Dados_Importacao
     Private Sub B_Ajuda_Dados_Importacao_Entrada_MouseUp(sender As Object, e As Windows.Input.MouseButtonEventArgs) Handles B_Ajuda_Dados_Importacao_Entrada.MouseUp
 
-        If _Ajuda_Dados_Importacao_Saida Is Nothing OrElse _Ajuda_Dados_Importacao_Saida.Situacao = IdealSoftPopup_Situacao.Fechado Then
+        If _Ajuda_Dados_Importacao_Saida Is Nothing OrElse _Ajuda_Dados_Importacao_Saida.Situacao = JaltaRioPopup_Situacao.Fechado Then
             _Ajuda_Dados_Importacao_Saida = New Ajuda_Dados_Importacao
             _Ajuda_Dados_Importacao_Saida.Mostrar(Me, B_Ajuda_Dados_Importacao_Entrada)
 

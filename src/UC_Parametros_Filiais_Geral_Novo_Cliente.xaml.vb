@@ -1,4 +1,4 @@
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports System.Windows.Controls
 Imports System.Windows.Input
 Imports S9_Funcoes
@@ -47,7 +47,7 @@ Public Class BranchCodeEntryControl
 
     End Sub
 
-    Private Sub B_Gravar_Valida_Gravacao(ByVal sender As System.Object, ByVal e As IdealSoftControls.Valida_GravacaoEventArgs) Handles B_Gravar.Valida_Gravacao
+    Private Sub B_Gravar_Valida_Gravacao(ByVal sender As System.Object, ByVal e As JaltaRioControls.Valida_GravacaoEventArgs) Handles B_Gravar.Valida_Gravacao
 
 
         With _Tela_Pai.Controlador.Linha
@@ -123,7 +123,7 @@ Public Class BranchCodeEntryControl
 
         ' A new popup is created only when none exists or the last one is hidden, so repeated
         ' clicks never stack popups.
-        If _Popup_Ajuda Is Nothing OrElse _Popup_Ajuda.Situacao = IdealSoftPopup_Situacao.Oculto Then
+        If _Popup_Ajuda Is Nothing OrElse _Popup_Ajuda.Situacao = JaltaRioPopup_Situacao.Oculto Then
             _Popup_Ajuda = New Ajuda_Gerar_Cod_Automaticamente
 
             _Popup_Ajuda.Mostrar(Me, B_Ajuda_Gerar_Codigo_Automaticamente, Nothing)

@@ -1,7 +1,7 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports S9_Ambiente
 Imports S9_Classe_Dados
 Imports S9_DirtyChecker
@@ -49,13 +49,13 @@ Public Class UC_Parametros_Filial_Altera_Codigo
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", Mensagem, dialogo_botoes:=Dialogo.Botoes.Ok,
                            tamanho_dialogo:=Tamanhos_Dialogo_Modal.Alerta, Elemento_Foco_Apos_Fechar:=Text_Novo_Codigo)
             ' Keeps the error text on the field after the dialog closes.
-            CType(Text_Novo_Codigo, IdealSoftTextBoxNumerico).Mensagem_Erro = Mensagem
+            CType(Text_Novo_Codigo, JaltaRioTextBoxNumerico).Mensagem_Erro = Mensagem
             Exit Sub
         ElseIf Codigo_Alterado = _Tela_Pai.Controlador.Linha.Codigo Then
             Mensagem = "O código informado é igual ao atual. Favor corrigir."
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", Mensagem, dialogo_botoes:=Dialogo.Botoes.Ok,
                            tamanho_dialogo:=Tamanhos_Dialogo_Modal.Alerta, Elemento_Foco_Apos_Fechar:=Text_Novo_Codigo)
-            CType(Text_Novo_Codigo, IdealSoftTextBoxNumerico).Mensagem_Erro = Mensagem
+            CType(Text_Novo_Codigo, JaltaRioTextBoxNumerico).Mensagem_Erro = Mensagem
             Exit Sub
         End If
 
@@ -66,7 +66,7 @@ Public Class UC_Parametros_Filial_Altera_Codigo
             Mensagem = "O código informado já está em uso pela filial " & Codigo_Ja_Existente & "."
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", Mensagem, dialogo_botoes:=Dialogo.Botoes.Ok,
                            tamanho_dialogo:=Tamanhos_Dialogo_Modal.Alerta, Elemento_Foco_Apos_Fechar:=Text_Novo_Codigo)
-            CType(Text_Novo_Codigo, IdealSoftTextBoxNumerico).Mensagem_Erro = Mensagem
+            CType(Text_Novo_Codigo, JaltaRioTextBoxNumerico).Mensagem_Erro = Mensagem
             Exit Sub
         End If
 
@@ -76,7 +76,7 @@ Public Class UC_Parametros_Filial_Altera_Codigo
             Mensagem = "Essa função está bloqueada devido ao uso do módulo Bridge."
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", Mensagem, dialogo_botoes:=Dialogo.Botoes.Ok,
                            tamanho_dialogo:=Tamanhos_Dialogo_Modal.Alerta, Elemento_Foco_Apos_Fechar:=Text_Novo_Codigo)
-            CType(Text_Novo_Codigo, IdealSoftTextBoxNumerico).Mensagem_Erro = Mensagem
+            CType(Text_Novo_Codigo, JaltaRioTextBoxNumerico).Mensagem_Erro = Mensagem
             Exit Sub
         End If
 
@@ -118,7 +118,7 @@ Public Class UC_Parametros_Filial_Altera_Codigo
     Private Sub B_Ajuda_Alterar_Codigo_MouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles B_Ajuda_Alterar_Codigo.MouseUp
         ' A new help popup is created only when none is open, so repeated clicks do not stack
         ' popups.
-        If dce Is Nothing OrElse dce.Situacao = IdealSoftPopup_Situacao.Fechado Then
+        If dce Is Nothing OrElse dce.Situacao = JaltaRioPopup_Situacao.Fechado Then
             dce = New Ajuda_Alterar_Codigo_CliFor
             dce.Mostrar(Me, B_Ajuda_Alterar_Codigo)
         End If

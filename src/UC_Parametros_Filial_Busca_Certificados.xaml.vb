@@ -1,6 +1,6 @@
 Imports System.Windows
-Imports IdealSoftControls
-Imports IdealSoft_Funcoes
+Imports JaltaRioControls
+Imports JaltaRio_Funcoes
 Imports S9_Funcoes
 
 Partial Public Class UC_Parametros_Filial_Busca_Certificados
@@ -54,7 +54,7 @@ Partial Public Class UC_Parametros_Filial_Busca_Certificados
 
     End Sub
 
-    Private Sub Botoes_Cabecalho_Antes_Fechar(sender As Object, e As IdealSoftControls.ControleTelaEventArgs) Handles Botoes_Cabecalho.Antes_Fechar
+    Private Sub Botoes_Cabecalho_Antes_Fechar(sender As Object, e As JaltaRioControls.ControleTelaEventArgs) Handles Botoes_Cabecalho.Antes_Fechar
         Modulo_Animacoes.Ocultar_Tela(Me, 300, 0, True, Nothing, False, Nothing)
         ' Cancels the header's own close so the screen is hidden by the animation instead.
         e.Cancelar = True

@@ -3,8 +3,8 @@ Imports System.Windows.Controls
 Imports System.Windows.Controls.Primitives
 Imports System.Windows.Input
 Imports System.Windows.Media.Animation
-Imports IdealSoft_Funcoes.Arvore_Visual
-Imports IdealSoftControls
+Imports JaltaRio_Funcoes.Arvore_Visual
+Imports JaltaRioControls
 Imports S9_Classe_Dados
 Imports S9_Excecao
 Imports S9_Funcoes
@@ -183,7 +183,7 @@ Public Class UC_Parametros_Filial_Feriados
     Private Sub TextBox_GotFocus_1(sender As Object, e As RoutedEventArgs)
 
         ' Selects the row whose description box took focus, so Edit and Remove act on that row.
-        Dim Item = Localiza_Visual_Parent(Of IdealSoftListBoxItem)(DirectCast(e.OriginalSource, TextBox), Nothing)
+        Dim Item = Localiza_Visual_Parent(Of JaltaRioListBoxItem)(DirectCast(e.OriginalSource, TextBox), Nothing)
         If Item Is Nothing Then Exit Sub
 
         Lista_Feriados.SelectedItem = Item.DataContext
@@ -198,7 +198,7 @@ Public Class UC_Parametros_Filial_Feriados
     Private Ajuda_Feriados As Ajuda_Feriados_Filial
     Private Sub B_Buscar_Feriados_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Buscar_Feriados.MouseUp
         ' Keeps at most one help popup open; a new one is made only after the previous one closes.
-        If Ajuda_Feriados Is Nothing OrElse Ajuda_Feriados.Situacao = IdealSoftPopup_Situacao.Fechada Then
+        If Ajuda_Feriados Is Nothing OrElse Ajuda_Feriados.Situacao = JaltaRioPopup_Situacao.Fechada Then
             Ajuda_Feriados = New Ajuda_Feriados_Filial
             Ajuda_Feriados.Mostrar(Me, B_Buscar_Feriados, Nothing)
         End If

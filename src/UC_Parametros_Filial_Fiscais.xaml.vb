@@ -1,8 +1,8 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports IdealSoftControls
-Imports IdealSoft_Funcoes
+Imports JaltaRioControls
+Imports JaltaRio_Funcoes
 Imports S9_Funcoes
 Imports S9_Classe_Dados
 Imports S9_Ambiente
@@ -138,7 +138,7 @@ Public Class UC_Parametros_Filial_Fiscais
         ' exists or the last was hidden, so repeated clicks do not stack popups.
         Static Ajuda_Perc_Aprov As Ajuda_Perc_Aprov
 
-        If Ajuda_Perc_Aprov Is Nothing OrElse Ajuda_Perc_Aprov.Situacao = IdealSoftPopup_Situacao.Oculto Then
+        If Ajuda_Perc_Aprov Is Nothing OrElse Ajuda_Perc_Aprov.Situacao = JaltaRioPopup_Situacao.Oculto Then
             Ajuda_Perc_Aprov = New Ajuda_Perc_Aprov
 
             Ajuda_Perc_Aprov.Mostrar(Me, B_Ajuda_Perc_Aprov, Nothing)
@@ -230,7 +230,7 @@ Public Class UC_Parametros_Filial_Fiscais
     Private Sub B_Ajuda_Operacoes_Fiscais_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Ajuda_Operacoes_Fiscais.MouseUp
         Static Ajuda_Operacoes_Fiscais As Ajuda_Operacoes_Fiscais
 
-        If Ajuda_Operacoes_Fiscais Is Nothing OrElse Ajuda_Operacoes_Fiscais.Situacao = IdealSoftPopup_Situacao.Oculto Then
+        If Ajuda_Operacoes_Fiscais Is Nothing OrElse Ajuda_Operacoes_Fiscais.Situacao = JaltaRioPopup_Situacao.Oculto Then
             Ajuda_Operacoes_Fiscais = New Ajuda_Operacoes_Fiscais
 
             Ajuda_Operacoes_Fiscais.Mostrar(Me, B_Ajuda_Operacoes_Fiscais, Nothing)
@@ -243,7 +243,7 @@ Public Class UC_Parametros_Filial_Fiscais
     Private Sub B_Ajuda_Operacao_Estadual_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Ajuda_Operacao_Estadual.MouseUp
         Static Ajuda_Operacao_Estadual As Ajuda_Operacao_Estadual_Fiscal
 
-        If Ajuda_Operacao_Estadual Is Nothing OrElse Ajuda_Operacao_Estadual.Situacao = IdealSoftPopup_Situacao.Oculto Then
+        If Ajuda_Operacao_Estadual Is Nothing OrElse Ajuda_Operacao_Estadual.Situacao = JaltaRioPopup_Situacao.Oculto Then
             Ajuda_Operacao_Estadual = New Ajuda_Operacao_Estadual_Fiscal
 
             Ajuda_Operacao_Estadual.Mostrar(Me, B_Ajuda_Operacao_Estadual, Nothing)

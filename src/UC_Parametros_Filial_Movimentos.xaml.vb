@@ -4,7 +4,7 @@ Imports System.Windows.Media.Animation
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports S9_Classe_Dados
 Imports S9_Classes
 Imports S9_Excecao
@@ -33,7 +33,7 @@ Public Class UC_Parametros_Filial_Movimentos
         ' stack copies.
         Static chama_Ajuda_Verifica_Estoque_Ideal As Ajuda_Verifica_Estoque_Ideal
         ' A new popup is built only when none exists yet or the last one has closed.
-        If chama_Ajuda_Verifica_Estoque_Ideal Is Nothing OrElse chama_Ajuda_Verifica_Estoque_Ideal.Situacao = IdealSoftPopup_Situacao.Fechada Then
+        If chama_Ajuda_Verifica_Estoque_Ideal Is Nothing OrElse chama_Ajuda_Verifica_Estoque_Ideal.Situacao = JaltaRioPopup_Situacao.Fechada Then
             chama_Ajuda_Verifica_Estoque_Ideal = New Ajuda_Verifica_Estoque_Ideal
             chama_Ajuda_Verifica_Estoque_Ideal.Mostrar(Me, B_Ajuda_Verifica_Estoque_Ideal, Nothing)
         End If

@@ -1,6 +1,6 @@
 Imports S9_Funcoes
 Imports S9_Ambiente
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports System.Windows
 Partial Public Class UC_Parametros_Impressora_Dados_Impressora
     Private _Tela_Pai As Tela_Parametros_Impressora

@@ -151,7 +151,7 @@ Public Class UC_Passo_Carta
         ' Kept per instance so repeated clicks reuse one open popup. A new popup is built only
         ' when none exists or the previous one is closed.
         Static _ajudaFormatacao As Ajuda_Passo_Carta_Formatacao
-        If _ajudaFormatacao Is Nothing OrElse _ajudaFormatacao.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Fechado Then
+        If _ajudaFormatacao Is Nothing OrElse _ajudaFormatacao.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechado Then
             _ajudaFormatacao = New Ajuda_Passo_Carta_Formatacao
             _ajudaFormatacao.Mostrar(Me, B_Ajuda_Formatacao)
         End If
@@ -159,7 +159,7 @@ Public Class UC_Passo_Carta
 
     Private Sub B_Ajuda_Margem_Superior_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Ajuda_Margem_Superior.MouseUp
         Static _ajudaMargemSuperior As Ajuda_Passo_Carta_Margem_Superior
-        If _ajudaMargemSuperior Is Nothing OrElse _ajudaMargemSuperior.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Fechado Then
+        If _ajudaMargemSuperior Is Nothing OrElse _ajudaMargemSuperior.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechado Then
             _ajudaMargemSuperior = New Ajuda_Passo_Carta_Margem_Superior
             _ajudaMargemSuperior.Mostrar(Me, B_Ajuda_Margem_Superior)
         End If

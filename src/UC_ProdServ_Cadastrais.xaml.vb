@@ -1,9 +1,9 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports IdealSoft_Classe_Dados
-Imports IdealSoft_Funcoes
-Imports IdealSoftControls
+Imports JaltaRio_Classe_Dados
+Imports JaltaRio_Funcoes
+Imports JaltaRioControls
 Imports S9_Ambiente
 Imports S9_Classe_Dados
 Imports S9_Classes
@@ -609,7 +609,7 @@ Public Class FractionalStockScreen
         Static _helpImportNotesPopup As Ajuda_Enviar_Observacoes_Nota
 
         'Se estiver aberto,
-        If Not _helpImportNotesPopup Is Nothing AndAlso _helpImportNotesPopup.Situacao <> IdealSoftControls.IdealSoftPopup_Situacao.Oculto Then Exit Sub
+        If Not _helpImportNotesPopup Is Nothing AndAlso _helpImportNotesPopup.Situacao <> JaltaRioControls.JaltaRioPopup_Situacao.Oculto Then Exit Sub
 
         'Instancia a Ajuda
         _helpImportNotesPopup = New Ajuda_Enviar_Observacoes_Nota
@@ -787,7 +787,7 @@ Public Class FractionalStockScreen
         Static _helpSoldByWeightPopup As Ajuda_Vendido_Por_Peso
 
         'Se estiver aberto,
-        If Not _helpSoldByWeightPopup Is Nothing AndAlso _helpSoldByWeightPopup.Situacao <> IdealSoftControls.IdealSoftPopup_Situacao.Oculto Then Exit Sub
+        If Not _helpSoldByWeightPopup Is Nothing AndAlso _helpSoldByWeightPopup.Situacao <> JaltaRioControls.JaltaRioPopup_Situacao.Oculto Then Exit Sub
 
         'Instancia a Ajuda
         _helpSoldByWeightPopup = New Ajuda_Vendido_Por_Peso
@@ -802,7 +802,7 @@ Public Class FractionalStockScreen
         Static _helpSiteProdPopup As Ajuda_Site_ProdServ
 
         'Se estiver aberto,
-        If Not _helpSiteProdPopup Is Nothing AndAlso _helpSiteProdPopup.Situacao <> IdealSoftControls.IdealSoftPopup_Situacao.Oculto Then Exit Sub
+        If Not _helpSiteProdPopup Is Nothing AndAlso _helpSiteProdPopup.Situacao <> JaltaRioControls.JaltaRioPopup_Situacao.Oculto Then Exit Sub
 
         'Instancia a Ajuda
         _helpSiteProdPopup = New Ajuda_Site_ProdServ
@@ -816,7 +816,7 @@ Public Class FractionalStockScreen
         Static _helpOutputTextPopup As Ajuda_Texto_Saidas_ProdServ
 
         'Se estiver aberto,
-        If Not _helpOutputTextPopup Is Nothing AndAlso _helpOutputTextPopup.Situacao <> IdealSoftControls.IdealSoftPopup_Situacao.Oculto Then Exit Sub
+        If Not _helpOutputTextPopup Is Nothing AndAlso _helpOutputTextPopup.Situacao <> JaltaRioControls.JaltaRioPopup_Situacao.Oculto Then Exit Sub
 
         'Instancia a Ajuda
         _helpOutputTextPopup = New Ajuda_Texto_Saidas_ProdServ
@@ -972,7 +972,7 @@ Public Class FractionalStockScreen
         Static _helpSaleUnitPopup As Ajuda_Unid_Venda
 
         'Se estiver aberto,
-        If Not _helpSaleUnitPopup Is Nothing AndAlso _helpSaleUnitPopup.Situacao <> IdealSoftControls.IdealSoftPopup_Situacao.Oculto Then Exit Sub
+        If Not _helpSaleUnitPopup Is Nothing AndAlso _helpSaleUnitPopup.Situacao <> JaltaRioControls.JaltaRioPopup_Situacao.Oculto Then Exit Sub
 
         'Instancia a Ajuda
         _helpSaleUnitPopup = New Ajuda_Unid_Venda()

@@ -25,7 +25,7 @@ Public Class ProductBatchRegistrationControl
     End Property
     Public Property Ordem_Prod_Serv As Integer
     Private WithEvents _Espera_Circular As Espera_Circular
-    Private Overloads Sub B_Gravar_Valida_Gravacao(ByVal sender As Object, e As IdealSoftControls.Valida_GravacaoEventArgs) Handles B_Gravar.Valida_Gravacao
+    Private Overloads Sub B_Gravar_Valida_Gravacao(ByVal sender As Object, e As JaltaRioControls.Valida_GravacaoEventArgs) Handles B_Gravar.Valida_Gravacao
         Try
             _Tela_Pai.Tela_Pai.Controlador_Produtos.Controlador_Lotes.Gravar_Lista_Sync()
             ' Reached only when the save did not throw. On failure, e.Ocorreu_Erro reports it and
@@ -46,7 +46,7 @@ Public Class ProductBatchRegistrationControl
     Private _Ajuda_Lotes As Ajuda_Lotes_ProdServ
     Private Sub B_Ajuda_Lotes_MouseUp(sender As Object, e As Input.MouseButtonEventArgs) Handles B_Ajuda_Lotes.MouseUp
         ' A new help popup is created only when none is visible, so popups never stack.
-        If _Ajuda_Lotes Is Nothing OrElse _Ajuda_Lotes.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Oculto Then
+        If _Ajuda_Lotes Is Nothing OrElse _Ajuda_Lotes.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Oculto Then
             _Ajuda_Lotes = New Ajuda_Lotes_ProdServ
             _Ajuda_Lotes.Mostrar(Me, B_Ajuda_Lotes)
         End If
@@ -112,7 +112,7 @@ Public Class ProductBatchRegistrationControl
             Case Else : e.Handled = False
         End Select
     End Sub
-    Private Sub Filial_Busca_Clicou_Lupa(sender As Object, e As IdealSoftControls.Clicou_LupaEventArgs) Handles Filial_Busca.Clicou_Lupa
+    Private Sub Filial_Busca_Clicou_Lupa(sender As Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles Filial_Busca.Clicou_Lupa
         Dim Margem_Detalhes As New Windows.Thickness
         Tela_Pai.Tela_Pai.Controlador_Produtos.Controlador_Lotes.Controlador_Filtro_Lote.Detalhe_Filial.Selecionar(Tela_Raiz, Tela_Em_Si, "Filiais - Busca", Buscar,,
              Filial_Busca.Text,,,,,,, Margem_Detalhes, Buscar)
@@ -122,7 +122,7 @@ Public Class ProductBatchRegistrationControl
         ' the field to lose focus.
         Filial_Busca.GetBindingExpression(TextBox.TextProperty).UpdateSource()
     End Sub
-    Private Sub Pesquisa_Concluida(sender As Object, e As IdealSoft_Classe_Dados.Pesquisa_ConcluidaEventArgs)
+    Private Sub Pesquisa_Concluida(sender As Object, e As JaltaRio_Classe_Dados.Pesquisa_ConcluidaEventArgs)
         e.Handled = True
         If e.Exception IsNot Nothing Then
             Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", e.Exception.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Grande, Nothing, Nothing,

@@ -2,8 +2,8 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
 Imports S9_Classe_Dados
-Imports IdealSoft_Classe_Dados
-Imports IdealSoftControls
+Imports JaltaRio_Classe_Dados
+Imports JaltaRioControls
 Imports S9_Ambiente
 Imports S9_Funcoes
 Imports S9_Utilitarios_Dados
@@ -55,7 +55,7 @@ Public Class ProductSeriesControl
         Static Ajuda_Series As Ajuda_Series_ProdServ
 
         ' Exibe o ajuda
-        If Ajuda_Series Is Nothing OrElse Ajuda_Series.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Oculto Then
+        If Ajuda_Series Is Nothing OrElse Ajuda_Series.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Oculto Then
             Ajuda_Series = New Ajuda_Series_ProdServ
             Ajuda_Series.Mostrar(Me, B_Ajuda_Series)
         End If

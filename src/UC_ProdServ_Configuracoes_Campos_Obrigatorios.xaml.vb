@@ -6,7 +6,7 @@ Public Class ProdServRequiredFieldsControl
 
         ' A new help pop-up is created only when none exists or the previous one is Fechada, so
         ' clicks never stack them.
-        If Me.elo Is Nothing OrElse Me.elo.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Fechada Then
+        If Me.elo Is Nothing OrElse Me.elo.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechada Then
 
             Me.elo = New Ajuda_Campos_Obrigatorios_ProdServ
             Me.elo.Mostrar(Me, Me.B_Ajuda_Campos_Obrigatorios)

@@ -1,4 +1,4 @@
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports S9_Classe_Dados
 
 Public Class ProdServGeneralSettingsControl
@@ -21,7 +21,7 @@ Public Class ProdServGeneralSettingsControl
 
         ' As with the other help buttons, a pop-up opens only after the previous one reports
         ' Fechada.
-        If Me.elp Is Nothing OrElse Me.elp.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Fechada Then
+        If Me.elp Is Nothing OrElse Me.elp.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechada Then
 
             Me.elp = New Ajuda_Prox_Codigo_ProdServ
             Me.elp.Mostrar(Me, Me.B_Ajuda_Prox_Codigo)
@@ -34,7 +34,7 @@ Public Class ProdServGeneralSettingsControl
 
     Private Sub B_Ajuda_Campos_Padroes_MouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles B_Ajuda_Campos_Padroes.MouseUp
 
-        If Me.elq Is Nothing OrElse Me.elq.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Fechada Then
+        If Me.elq Is Nothing OrElse Me.elq.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechada Then
 
             Me.elq = New Ajuda_Campos_Padroes_ProdServ
             Me.elq.Mostrar(Me, Me.B_Ajuda_Campos_Padroes)

@@ -3,7 +3,7 @@ Imports S9_Funcoes
 Imports System.Runtime.CompilerServices
 Imports System.Windows
 Imports System.Windows.Controls
-Imports IdealSoft_Classe_Dados
+Imports JaltaRio_Classe_Dados
 Imports S9_Utilitarios_Dados
 Imports S9_Classe_Dados
 Imports S9_Classes
@@ -35,7 +35,7 @@ Partial Public Class ProdServFiscalPanel
     ''' <summary>
     ''' A finished grid edit turns Save on. Nothing here turns it back off.
     ''' </summary>
-    Private Sub DataGrid_Codigo_Natureza_Receita_Concluiu_Edicao(Item_Selecionado As Object, Coluna As IdealSoftControls.IdealsoftDataGridColumn) Handles DataGrid_Codigo_Natureza_Receita.Concluiu_Edicao
+    Private Sub DataGrid_Codigo_Natureza_Receita_Concluiu_Edicao(Item_Selecionado As Object, Coluna As JaltaRioControls.JaltaRioDataGridColumn) Handles DataGrid_Codigo_Natureza_Receita.Concluiu_Edicao
         If Tela_Pai.B_Gravar.IsEnabled = False Then
             Tela_Pai.B_Gravar.IsEnabled = True
         End If
@@ -60,7 +60,7 @@ Partial Public Class ProdServFiscalPanel
 
         Static Ajuda As Ajuda_Codigo_Nat_Receita
 
-        If Ajuda Is Nothing OrElse Ajuda.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Fechado Then
+        If Ajuda Is Nothing OrElse Ajuda.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechado Then
 
             Ajuda = New Ajuda_Codigo_Nat_Receita
 
@@ -156,7 +156,7 @@ Partial Public Class ProdServFiscalPanel
 
         Static Ajuda As Ajuda_Medicamentos_ProdServ
 
-        If Ajuda Is Nothing OrElse Ajuda.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Fechado Then
+        If Ajuda Is Nothing OrElse Ajuda.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechado Then
 
             Ajuda = New Ajuda_Medicamentos_ProdServ
 
@@ -172,7 +172,7 @@ Partial Public Class ProdServFiscalPanel
 
         Static Ajuda As Ajuda_Mensagem_Nota_ProdServ
 
-        If Ajuda Is Nothing OrElse Ajuda.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Fechado Then
+        If Ajuda Is Nothing OrElse Ajuda.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechado Then
 
             Ajuda = New Ajuda_Mensagem_Nota_ProdServ
 
@@ -187,7 +187,7 @@ Partial Public Class ProdServFiscalPanel
 
         Static Ajuda As Ajuda_ProdServ_Produtos_ANP
 
-        If Ajuda Is Nothing OrElse Ajuda.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Fechado Then
+        If Ajuda Is Nothing OrElse Ajuda.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechado Then
 
             Ajuda = New Ajuda_ProdServ_Produtos_ANP
 
@@ -219,7 +219,7 @@ Partial Public Class ProdServFiscalPanel
 
         Static Ajuda As Ajuda_ProdServ_FCI
 
-        If Ajuda Is Nothing OrElse Ajuda.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Fechado Then
+        If Ajuda Is Nothing OrElse Ajuda.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechado Then
 
             Ajuda = New Ajuda_ProdServ_FCI
 
@@ -235,7 +235,7 @@ Partial Public Class ProdServFiscalPanel
 
         Static Ajuda As Ajuda_ProdServ_Valor_Conteudo_Importado
 
-        If Ajuda Is Nothing OrElse Ajuda.Situacao = IdealSoftControls.IdealSoftPopup_Situacao.Fechado Then
+        If Ajuda Is Nothing OrElse Ajuda.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechado Then
 
             Ajuda = New Ajuda_ProdServ_Valor_Conteudo_Importado
 

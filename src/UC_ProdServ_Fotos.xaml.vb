@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 Imports System.Windows.Controls
 Imports System.Windows.Media.Animation
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports S9_Ambiente
 Imports S9_Funcoes
 Imports S9_Utilitarios_Dados
@@ -291,14 +291,14 @@ Public Class ProductPhotosControl
     Private Sub B_Ajuda_Fotos_MouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles B_Ajuda_Fotos.MouseUp
         ' A new help popup is created only when none exists or the previous one is closed, so
         ' repeated clicks do not stack popups.
-        If Me.Popup_Ajuda_Fotos_ProdServ Is Nothing OrElse Popup_Ajuda_Fotos_ProdServ.Situacao = IdealSoftPopup_Situacao.Window_fechada Then
+        If Me.Popup_Ajuda_Fotos_ProdServ Is Nothing OrElse Popup_Ajuda_Fotos_ProdServ.Situacao = JaltaRioPopup_Situacao.Window_fechada Then
             Popup_Ajuda_Fotos_ProdServ = New Ajuda_Fotos_ProdServ
             Popup_Ajuda_Fotos_ProdServ.Mostrar(Me, B_Ajuda_Fotos, Nothing)
         End If
     End Sub
 
     Private Sub B_Ajuda_Fotos_Explicacao_MouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles B_Ajuda_Fotos_Explicacao.MouseUp
-        If Me.Popup_Ajuda_Fotos Is Nothing OrElse Popup_Ajuda_Fotos.Situacao = IdealSoftPopup_Situacao.Window_fechada Then
+        If Me.Popup_Ajuda_Fotos Is Nothing OrElse Popup_Ajuda_Fotos.Situacao = JaltaRioPopup_Situacao.Window_fechada Then
             Popup_Ajuda_Fotos = New Ajuda_Fotos
             Popup_Ajuda_Fotos.Mostrar(Me, B_Ajuda_Fotos, Nothing)
         End If

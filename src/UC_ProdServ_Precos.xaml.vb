@@ -6,7 +6,7 @@ Imports System.Windows.Controls.Primitives
 Imports System.Windows.Media.Animation
 Imports System.Data.Entity
 Imports S9_Classe_Dados
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports S9_Funcoes
 
 #End Region ' Imports
@@ -60,7 +60,7 @@ Public Class ProdServEditScreen
         Carregado = True
 
         ' addhandlers
-        Grid_Precos.AddHandler(IdealSoftControls.IdealSoftTextBoxNumerico.Valor_ChangedEvent, New RoutedEventHandler(AddressOf Grid_Precos_Valor_Changed))
+        Grid_Precos.AddHandler(JaltaRioControls.JaltaRioTextBoxNumerico.Valor_ChangedEvent, New RoutedEventHandler(AddressOf Grid_Precos_Valor_Changed))
 
     End Sub
 

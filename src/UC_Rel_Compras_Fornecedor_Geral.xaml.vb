@@ -1,4 +1,4 @@
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 Imports S9_Ambiente.Ambiente
 Imports S9_Classe_Dados
 Imports S9_Classes

@@ -1,7 +1,7 @@
 Imports System.Windows
 Imports System.Windows.Controls
-Imports IdealSoftControls
-Imports IdealSoft_Funcoes
+Imports JaltaRioControls
+Imports JaltaRio_Funcoes
 Imports S9_Classes
 Imports S9_Utilitarios_Dados
 
@@ -79,7 +79,7 @@ Public Class UC_Rel_Prod_Serv_Catalogo_Produtos_Geral
 
         ' Only one help popup at a time. A new one is created only when none exists or the last
         ' one is closed, so clicks while it is open do nothing.
-        If Pop_Up_Ajuda_Cod_Barras Is Nothing OrElse Pop_Up_Ajuda_Cod_Barras.Situacao = IdealSoftPopup_Situacao.Fechado Then
+        If Pop_Up_Ajuda_Cod_Barras Is Nothing OrElse Pop_Up_Ajuda_Cod_Barras.Situacao = JaltaRioPopup_Situacao.Fechado Then
             Pop_Up_Ajuda_Cod_Barras = New Ajuda_Cod_Barras_Catalogo_Produtos
             Pop_Up_Ajuda_Cod_Barras.Mostrar(CType(Me, UserControl), B_Ajuda_Cod_Barras_Catalogo_Produtos)
         End If

@@ -6,7 +6,7 @@ Imports System.Windows
 Imports System.Windows.Controls
 
 Imports S9_Classe_Dados
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 
 Public Class UC_Rel_Prod_Serv_Catalogo_Produtos_Selecoes
 
@@ -18,7 +18,7 @@ Public Class UC_Rel_Prod_Serv_Catalogo_Produtos_Selecoes
             ' Looked up lazily from the visual tree and cached once found. If this control is
             ' not inside a Tela_Rel_Prod_Serv_Catalogo and no value was set, this stays
             ' Nothing and every lookup handler below fails.
-            If Me._Tela_Pai Is Nothing Then Me._Tela_Pai = IdealSoft_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of Tela_Rel_Prod_Serv_Catalogo)(Me, Nothing)
+            If Me._Tela_Pai Is Nothing Then Me._Tela_Pai = JaltaRio_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of Tela_Rel_Prod_Serv_Catalogo)(Me, Nothing)
             Return Me._Tela_Pai
         End Get
         Set(value As Tela_Rel_Prod_Serv_Catalogo)

@@ -6,8 +6,8 @@ Imports S9_Classe_Dados
 Imports S9_Classes
 Imports S9_Utilitarios_Dados
 Imports S9_Ambiente.Ambiente
-Imports IdealSoftControls
-Imports IdealSoft_Funcoes
+Imports JaltaRioControls
+Imports JaltaRio_Funcoes
 Imports S9_Telas.Tela_Rel_Prod_Serv
 Imports System.Linq.Expressions
 Imports System.Windows.Markup

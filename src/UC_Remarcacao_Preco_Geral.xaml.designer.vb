@@ -12,7 +12,7 @@ Friend WithEvents UC_Geral As Global.S9_Telas.UC_Remarcacao_Preco_Geral
 '''Nome_Configuracao Name Field
 '''</summary>
 <Global.System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1823:AvoidUnusedPrivateFields")>  _
-Friend WithEvents Nome_Configuracao As Global.IdealSoftControls.IdealSoftTextBox
+Friend WithEvents Nome_Configuracao As Global.JaltaRioControls.JaltaRioTextBox
 
 '''<summary>
 '''Balao_Adicione_Remarcacao_Preco Name Field
@@ -24,31 +24,31 @@ Friend WithEvents Balao_Adicione_Remarcacao_Preco As Global.System.Windows.Contr
 '''Grid_Filtros Name Field
 '''</summary>
 <Global.System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1823:AvoidUnusedPrivateFields")>  _
-Friend WithEvents Grid_Filtros As Global.IdealSoftControls.IdealSoftDataGrid
+Friend WithEvents Grid_Filtros As Global.JaltaRioControls.JaltaRioDataGrid
 
 '''<summary>
 '''PART_Adicionar Name Field
 '''</summary>
 <Global.System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1823:AvoidUnusedPrivateFields")>  _
-Friend WithEvents PART_Adicionar As Global.IdealSoftControls.IdealSoftButton
+Friend WithEvents PART_Adicionar As Global.JaltaRioControls.JaltaRioButton
 
 '''<summary>
 '''PART_Editar Name Field
 '''</summary>
 <Global.System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1823:AvoidUnusedPrivateFields")>  _
-Friend WithEvents PART_Editar As Global.IdealSoftControls.IdealSoftButton
+Friend WithEvents PART_Editar As Global.JaltaRioControls.JaltaRioButton
 
 '''<summary>
 '''PART_Remover Name Field
 '''</summary>
 <Global.System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1823:AvoidUnusedPrivateFields")>  _
-Friend WithEvents PART_Remover As Global.IdealSoftControls.IdealSoftButton
+Friend WithEvents PART_Remover As Global.JaltaRioControls.JaltaRioButton
 
 '''<summary>
 '''Remarcar_Direto Name Field
 '''</summary>
 <Global.System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1823:AvoidUnusedPrivateFields")>  _
-Friend WithEvents Remarcar_Direto As Global.IdealSoftControls.IdealSoftCheckBox
+Friend WithEvents Remarcar_Direto As Global.JaltaRioControls.JaltaRioCheckBox
 
 Private _contentLoaded As Boolean
 
@@ -79,7 +79,7 @@ Public Sub Connect(ByVal connectionId As Integer, ByVal target As Object) Implem
         Return
     End If
     If (connectionId = 2) Then
-        Me.Nome_Configuracao = CType(target,Global.IdealSoftControls.IdealSoftTextBox)
+        Me.Nome_Configuracao = CType(target,Global.JaltaRioControls.JaltaRioTextBox)
         Return
     End If
     If (connectionId = 3) Then
@@ -87,23 +87,23 @@ Public Sub Connect(ByVal connectionId As Integer, ByVal target As Object) Implem
         Return
     End If
     If (connectionId = 4) Then
-        Me.Grid_Filtros = CType(target,Global.IdealSoftControls.IdealSoftDataGrid)
+        Me.Grid_Filtros = CType(target,Global.JaltaRioControls.JaltaRioDataGrid)
         Return
     End If
     If (connectionId = 5) Then
-        Me.PART_Adicionar = CType(target,Global.IdealSoftControls.IdealSoftButton)
+        Me.PART_Adicionar = CType(target,Global.JaltaRioControls.JaltaRioButton)
         Return
     End If
     If (connectionId = 6) Then
-        Me.PART_Editar = CType(target,Global.IdealSoftControls.IdealSoftButton)
+        Me.PART_Editar = CType(target,Global.JaltaRioControls.JaltaRioButton)
         Return
     End If
     If (connectionId = 7) Then
-        Me.PART_Remover = CType(target,Global.IdealSoftControls.IdealSoftButton)
+        Me.PART_Remover = CType(target,Global.JaltaRioControls.JaltaRioButton)
         Return
     End If
     If (connectionId = 8) Then
-        Me.Remarcar_Direto = CType(target,Global.IdealSoftControls.IdealSoftCheckBox)
+        Me.Remarcar_Direto = CType(target,Global.JaltaRioControls.JaltaRioCheckBox)
         Return
     End If
     Me._contentLoaded = true

@@ -7,8 +7,8 @@ Imports S9_Ambiente
 Imports S9_Classe_Dados
 Imports S9_Classes
 Imports S9_Funcoes
-Imports IdealSoft_Classe_Dados
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Classe_Dados
+Imports JaltaRio_Funcoes
 
 Partial Public Class UC_Remarcacao_Preco_Geral
     Inherits UserControl

@@ -6,8 +6,8 @@ Imports System.Windows.Input
 Imports S9_Classe_Dados
 Imports S9_Classes
 Imports S9_Funcoes
-Imports IdealSoftControls
-Imports IdealSoft_Funcoes
+Imports JaltaRioControls
+Imports JaltaRio_Funcoes
 Imports S9_Excecao.Excecoes
 
 #End Region
@@ -165,7 +165,7 @@ Public Class UC_Remarcacao_Preco_Importar_XML
         ' nothing.
         Static Ajuda As Ajuda_Importar_Xml_Preco_Remarcacao
 
-        If Not Ajuda Is Nothing AndAlso Not Ajuda.Situacao = IdealSoftPopup_Situacao.Fechado Then
+        If Not Ajuda Is Nothing AndAlso Not Ajuda.Situacao = JaltaRioPopup_Situacao.Fechado Then
             Return
         End If
 

@@ -1,6 +1,6 @@
 Imports S9_Classes
 Imports S9_Funcoes
-Imports IdealSoft_Classe_Dados
+Imports JaltaRio_Classe_Dados
 Imports S9_Classe_Dados
 Imports S9_Ambiente
 Imports System.ComponentModel

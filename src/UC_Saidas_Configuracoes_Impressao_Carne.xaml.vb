@@ -1,6 +1,6 @@
 Imports S9_Classes
 Imports S9_Funcoes
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports System.Printing
 Imports System.Windows
 Imports System.Windows.Controls

@@ -1,6 +1,6 @@
 Imports S9_Classes
 Imports S9_Funcoes
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Media.Animation
@@ -9,7 +9,7 @@ Public Class UC_Saidas_Configuracoes_Impressao_Despacho
 
     Public ReadOnly Property Tela_Pai() As Tela_Saidas_Configuracoes
         Get
-            Return IdealSoft_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of Tela_Saidas_Configuracoes)(Me, Nothing)
+            Return JaltaRio_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of Tela_Saidas_Configuracoes)(Me, Nothing)
         End Get
     End Property
 
@@ -33,9 +33,9 @@ Public Class UC_Saidas_Configuracoes_Impressao_Despacho
         Tela_Pai.Configuracao.DESPACHO_ARGOX_MARGEM_SUPERIOR = 100
 
         ' Refresh the bound boxes so they show the values just written.
-        Temperatura_Despacho.GetBindingExpression(IdealSoftTextBoxNumerico.ValorProperty).UpdateTarget()
-        Margem_Esquerda_Despacho.GetBindingExpression(IdealSoftTextBoxNumerico.ValorProperty).UpdateTarget()
-        Margem_Superior_Despacho.GetBindingExpression(IdealSoftTextBoxNumerico.ValorProperty).UpdateTarget()
+        Temperatura_Despacho.GetBindingExpression(JaltaRioTextBoxNumerico.ValorProperty).UpdateTarget()
+        Margem_Esquerda_Despacho.GetBindingExpression(JaltaRioTextBoxNumerico.ValorProperty).UpdateTarget()
+        Margem_Superior_Despacho.GetBindingExpression(JaltaRioTextBoxNumerico.ValorProperty).UpdateTarget()
 
     End Sub
 

@@ -9,17 +9,17 @@ Partial Public Class UC_Saidas_Configuracoes_ProdServ_Geral
     '''<summary>
     '''Permite_Serv control.
     '''</summary>
-    Friend WithEvents Permite_Serv As Global.IdealSoftControls.IdealSoftCheckBox
+    Friend WithEvents Permite_Serv As Global.JaltaRioControls.JaltaRioCheckBox
     
     '''<summary>
     '''Manter_Tecnico1 control.
     '''</summary>
-    Friend WithEvents Manter_Tecnico1 As Global.IdealSoftControls.IdealSoftCheckBox
+    Friend WithEvents Manter_Tecnico1 As Global.JaltaRioControls.JaltaRioCheckBox
     
     '''<summary>
     '''Manter_Tecnico2 control.
     '''</summary>
-    Friend WithEvents Manter_Tecnico2 As Global.IdealSoftControls.IdealSoftCheckBox
+    Friend WithEvents Manter_Tecnico2 As Global.JaltaRioControls.JaltaRioCheckBox
     
     '''<summary>
     '''StackPanel_Gravar_Prod_Log control.
@@ -29,32 +29,32 @@ Partial Public Class UC_Saidas_Configuracoes_ProdServ_Geral
     '''<summary>
     '''Gravar_Prod_Log control.
     '''</summary>
-    Friend WithEvents Gravar_Prod_Log As Global.IdealSoftControls.IdealSoftCheckBox
+    Friend WithEvents Gravar_Prod_Log As Global.JaltaRioControls.JaltaRioCheckBox
     
     '''<summary>
     '''Maximo_Linhas control.
     '''</summary>
-    Friend WithEvents Maximo_Linhas As Global.IdealSoftControls.IdealSoftTextBoxNumerico
+    Friend WithEvents Maximo_Linhas As Global.JaltaRioControls.JaltaRioTextBoxNumerico
     
     '''<summary>
     '''Um_Por_Linha control.
     '''</summary>
-    Friend WithEvents Um_Por_Linha As Global.IdealSoftControls.IdealSoftRadioButton
+    Friend WithEvents Um_Por_Linha As Global.JaltaRioControls.JaltaRioRadioButton
     
     '''<summary>
     '''Varios_Por_Linha control.
     '''</summary>
-    Friend WithEvents Varios_Por_Linha As Global.IdealSoftControls.IdealSoftRadioButton
+    Friend WithEvents Varios_Por_Linha As Global.JaltaRioControls.JaltaRioRadioButton
     
     '''<summary>
     '''Lote_Um_Por_Linha control.
     '''</summary>
-    Friend WithEvents Lote_Um_Por_Linha As Global.IdealSoftControls.IdealSoftRadioButton
+    Friend WithEvents Lote_Um_Por_Linha As Global.JaltaRioControls.JaltaRioRadioButton
     
     '''<summary>
     '''Lote_Varios_Por_Linha control.
     '''</summary>
-    Friend WithEvents Lote_Varios_Por_Linha As Global.IdealSoftControls.IdealSoftRadioButton
+    Friend WithEvents Lote_Varios_Por_Linha As Global.JaltaRioControls.JaltaRioRadioButton
     
     '''<summary>
     '''Grid_Produtos_Sem_Carga_Tributaria control.
@@ -64,5 +64,5 @@ Partial Public Class UC_Saidas_Configuracoes_ProdServ_Geral
     '''<summary>
     '''B_Exibir_Mensagem_Produtos_Sem_Carga_Tributaria control.
     '''</summary>
-    Friend WithEvents B_Exibir_Mensagem_Produtos_Sem_Carga_Tributaria As Global.IdealSoftControls.IdealSoftButton
+    Friend WithEvents B_Exibir_Mensagem_Produtos_Sem_Carga_Tributaria As Global.JaltaRioControls.JaltaRioButton
 End Class

@@ -29,7 +29,7 @@ Public Class UC_Saidas_Configuracoes_ProdServ_Geral
         Load = True
 
         'Mensagem Funcionarios
-        IdealSoft_Funcoes.Modulo_Visibilidade.SetVisibilidade_Atual(Grid_Produtos_Sem_Carga_Tributaria, Not Classe_Avisos_Temporarios_Funcionarios.Exibir_Funcao(Classe_Avisos_Temporarios_Funcionarios.Avisos_Funcoes.Grid_Produtos_Sem_Carga_Tributaria), Visibility.Collapsed, Nothing)
+        JaltaRio_Funcoes.Modulo_Visibilidade.SetVisibilidade_Atual(Grid_Produtos_Sem_Carga_Tributaria, Not Classe_Avisos_Temporarios_Funcionarios.Exibir_Funcao(Classe_Avisos_Temporarios_Funcionarios.Avisos_Funcoes.Grid_Produtos_Sem_Carga_Tributaria), Visibility.Collapsed, Nothing)
 
     End Sub
 
@@ -37,7 +37,7 @@ Public Class UC_Saidas_Configuracoes_ProdServ_Geral
         'Gravando que não é para exibir
         Classe_Avisos_Temporarios_Funcionarios.Atualizar_Funcao(Classe_Avisos_Temporarios_Funcionarios.Avisos_Funcoes.Grid_Produtos_Sem_Carga_Tributaria, True)
         ' Hidden here because Loaded will not check again.
-        IdealSoft_Funcoes.Modulo_Visibilidade.SetVisibilidade_Atual(Grid_Produtos_Sem_Carga_Tributaria, False, Visibility.Collapsed, Nothing)
+        JaltaRio_Funcoes.Modulo_Visibilidade.SetVisibilidade_Atual(Grid_Produtos_Sem_Carga_Tributaria, False, Visibility.Collapsed, Nothing)
     End Sub
 
 End Class

@@ -1,8 +1,8 @@
 Imports System.ComponentModel
 Imports S9_Classe_Dados
 Imports S9_Classes
-Imports IdealSoft_Funcoes
-Imports IdealSoftControls
+Imports JaltaRio_Funcoes
+Imports JaltaRioControls
 Imports S9_Funcoes
 Imports S9_DirtyChecker
 Imports S9_Utilitarios_Dados
@@ -11,8 +11,8 @@ Imports System.Windows.Controls
 Imports System.Windows.Input
 Imports System.Windows.Media.Animation
 Imports S9_Ambiente
-Imports IdealSoft_Classe_Dados
-Imports IdealSoft_Classe_Dados.Excecoes
+Imports JaltaRio_Classe_Dados
+Imports JaltaRio_Classe_Dados.Excecoes
 
 ''' <summary>
 ''' Edit screen for the company's own freight records, hosted by a Tela_Busca_Simples. Configura
@@ -482,7 +482,7 @@ Public Class UC_Tela_Frete
         ' Only one help popup at a time. A new one opens only when none exists or the last one is
         ' closed.
         If _ajudaPopup IsNot Nothing Then
-            If _ajudaPopup.Situacao <> IdealSoftControls.IdealSoftPopup_Situacao.Fechado Then
+            If _ajudaPopup.Situacao <> JaltaRioControls.JaltaRioPopup_Situacao.Fechado Then
                 Exit Sub
             End If
         End If

@@ -1,4 +1,4 @@
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 Imports S9_Classe_Dados
 Imports S9_Funcoes
 Imports S9_Utilitarios_Dados
@@ -41,7 +41,7 @@ Public Class UC_Tipos_Protesto_Nao_Recebidos
 
     End Sub
 
-    Private Sub Origem_Clicada(sender As Object, e As IdealSoftControls.Botao_Clicado_EventArgs)
+    Private Sub Origem_Clicada(sender As Object, e As JaltaRioControls.Botao_Clicado_EventArgs)
 
         Dim Item_Transportar As View_Financeiro_Cobranca_Passos = e.Item
 
@@ -131,11 +131,11 @@ Public Class UC_Tipos_Protesto_Nao_Recebidos
         S9_Utilitarios_Dados.Funcoes_Util_Dados.Gravar_Log(S9_Utilitarios_Dados.Funcoes_Util_Dados.Modulo_Log.Contas_Receber_Pagar, Tela_Enum, Tipo, S9_Utilitarios_Dados.Funcoes_Util_Dados.Nivel_Log.Detalhe, Descricao, 0, 0, Buscados, S9_Ambiente.Ambiente.Filial_Atual.Instancia.Ordem, 0, False)
     End Sub
 
-    Private Sub Lista_Detalhes_Alterou_Ordenacao(coluna As Object, e As IdealSoftControls.Alterou_OrdenacaoEventArgs) Handles Lista.Alterou_Ordenacao
+    Private Sub Lista_Detalhes_Alterou_Ordenacao(coluna As Object, e As JaltaRioControls.Alterou_OrdenacaoEventArgs) Handles Lista.Alterou_Ordenacao
 
-        If TypeOf e.Coluna Is IdealSoftControls.IdealSoftDataGridColuna_Template Then
+        If TypeOf e.Coluna Is JaltaRioControls.JaltaRioDataGridColuna_Template Then
 
-            Dim coluna_template As IdealSoftControls.IdealSoftDataGridColuna_Template = e.Coluna
+            Dim coluna_template As JaltaRioControls.JaltaRioDataGridColuna_Template = e.Coluna
             ' Matched by exact header text and sort path. Renaming either silently stops the
             ' template swap.
             If e.Coluna.Header = "Cliente" Then

@@ -49,10 +49,10 @@ Public Class UC_Totais
 
         ' Each tab's controller must be this generic data class over View_Contas_Receber_Pagar, or
         ' DirectCast throws.
-        Dim Lista_Debito_Pagar = DirectCast(DirectCast(Tela_Pai.Aba_Cartoes_Recebidos.UserControl, UC_Cartoes_Nao_Recebidos).Controlador, IdealSoft_Classe_Dados.IdealSoftClasse_Dados(Of S9_Classe_Dados.View_Contas_Receber_Pagar, S9_Classe_Dados.S9DbContext)).Lista
-        Dim Lista_Cheques_Depositar = DirectCast(DirectCast(Tela_Pai.Aba_Cheques_Depositar.UserControl, UC_Cheques_Depositar).Controlador, IdealSoft_Classe_Dados.IdealSoftClasse_Dados(Of S9_Classe_Dados.View_Contas_Receber_Pagar, S9_Classe_Dados.S9DbContext)).Lista
-        Dim Lista_Contas_Pagar = DirectCast(DirectCast(Tela_Pai.Aba_Contas_Pagar.UserControl, UC_Contas_Pagar).Controlador, IdealSoft_Classe_Dados.IdealSoftClasse_Dados(Of S9_Classe_Dados.View_Contas_Receber_Pagar, S9_Classe_Dados.S9DbContext)).Lista
-        Dim Lista_Contas_Receber = DirectCast(DirectCast(Tela_Pai.Aba_Contas_Receber.UserControl, UC_Contas_Receber).Controlador, IdealSoft_Classe_Dados.IdealSoftClasse_Dados(Of S9_Classe_Dados.View_Contas_Receber_Pagar, S9_Classe_Dados.S9DbContext)).Lista
+        Dim Lista_Debito_Pagar = DirectCast(DirectCast(Tela_Pai.Aba_Cartoes_Recebidos.UserControl, UC_Cartoes_Nao_Recebidos).Controlador, JaltaRio_Classe_Dados.JaltaRioClasse_Dados(Of S9_Classe_Dados.View_Contas_Receber_Pagar, S9_Classe_Dados.S9DbContext)).Lista
+        Dim Lista_Cheques_Depositar = DirectCast(DirectCast(Tela_Pai.Aba_Cheques_Depositar.UserControl, UC_Cheques_Depositar).Controlador, JaltaRio_Classe_Dados.JaltaRioClasse_Dados(Of S9_Classe_Dados.View_Contas_Receber_Pagar, S9_Classe_Dados.S9DbContext)).Lista
+        Dim Lista_Contas_Pagar = DirectCast(DirectCast(Tela_Pai.Aba_Contas_Pagar.UserControl, UC_Contas_Pagar).Controlador, JaltaRio_Classe_Dados.JaltaRioClasse_Dados(Of S9_Classe_Dados.View_Contas_Receber_Pagar, S9_Classe_Dados.S9DbContext)).Lista
+        Dim Lista_Contas_Receber = DirectCast(DirectCast(Tela_Pai.Aba_Contas_Receber.UserControl, UC_Contas_Receber).Controlador, JaltaRio_Classe_Dados.JaltaRioClasse_Dados(Of S9_Classe_Dados.View_Contas_Receber_Pagar, S9_Classe_Dados.S9DbContext)).Lista
 
         Controlador.Pesquisas_Terminadas(CType(Lista_Debito_Pagar, IList), CType(Lista_Cheques_Depositar, IList), CType(Lista_Contas_Pagar, IList), CType(Lista_Contas_Receber, IList))
 

@@ -1,6 +1,6 @@
 Imports S9_Classe_Dados
 Imports S9_Utilitarios_Dados
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports System.Windows
 Imports System.Windows.Input
 Imports System.Windows.Controls
@@ -29,7 +29,7 @@ Public Class Uc_Rel_Estoque_Geral
         Get
             ' Looked up lazily from the visual tree. While the panel is not yet under a
             ' Tela_Rel_Estoque the lookup yields Nothing, and it is retried on the next access.
-            If _Tela_Pai Is Nothing Then _Tela_Pai = IdealSoft_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of Tela_Rel_Estoque)(Me, Nothing)
+            If _Tela_Pai Is Nothing Then _Tela_Pai = JaltaRio_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of Tela_Rel_Estoque)(Me, Nothing)
 
             Return _Tela_Pai
         End Get

@@ -2,6 +2,6 @@ Option Strict Off
 Option Explicit On
 
 Partial Public Class Ajuda_Importar_Xml_Valor_Frete
-    Inherits Global.IdealSoftControls.IdealSoftPopup
+    Inherits Global.JaltaRioControls.JaltaRioPopup
     
 End Class

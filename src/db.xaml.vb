@@ -1,4 +1,4 @@
-Imports IdealSoftControls
+Imports JaltaRioControls
 Imports System.Windows.Controls
 Imports System.Windows.Controls.Primitives
 
@@ -7,7 +7,7 @@ Imports S9_Classes
 
 Partial Public Class AccountEntryScreen
 
-  Inherits IdealSoftTela_Acoplavel
+  Inherits JaltaRioTela_Acoplavel
 
 #Region "Janela"
 
@@ -41,10 +41,10 @@ Partial Public Class AccountEntryScreen
 #Region "Coluna Esquerda"
 
 
-  Friend WithEvents Slider_Menu As IdealSoftSlider
+  Friend WithEvents Slider_Menu As JaltaRioSlider
 
-  Friend WithEvents Aba_Geral As IdealSoftSliderItem
-  Friend WithEvents Aba_Adicionais As IdealSoftSliderItem
+  Friend WithEvents Aba_Geral As JaltaRioSliderItem
+  Friend WithEvents Aba_Adicionais As JaltaRioSliderItem
 
 #Region "Adicionais"
 
@@ -53,7 +53,7 @@ Partial Public Class AccountEntryScreen
 
 #End Region
 
-  Friend WithEvents Aba_Cobranca As IdealSoftSliderItem
+  Friend WithEvents Aba_Cobranca As JaltaRioSliderItem
 
 #End Region
 
@@ -96,85 +96,85 @@ Partial Public Class AccountEntryScreen
 
   Friend WithEvents Separador_Resultados As Border
 
-  Friend WithEvents DataGrid_Resultados As IdealSoftDataGrid
-  Friend WithEvents Coluna_Cli_For As IdealSoftDataGridColuna_Botao
-  Friend WithEvents Coluna_Descricao As IdealSoftDataGridColuna_Texto
-  Friend WithEvents Coluna_Emissao As IdealSoftDataGridColuna_DataHora
+  Friend WithEvents DataGrid_Resultados As JaltaRioDataGrid
+  Friend WithEvents Coluna_Cli_For As JaltaRioDataGridColuna_Botao
+  Friend WithEvents Coluna_Descricao As JaltaRioDataGridColuna_Texto
+  Friend WithEvents Coluna_Emissao As JaltaRioDataGridColuna_DataHora
   ''' <summary>
   ''' The due date has two columns: a read-only date column and an editable template column. A
   ''' change to the binding or format of one should be made to the other as well.
   ''' </summary>
-  Friend WithEvents Coluna_Vencimento_Somente_Leitura As IdealSoftDataGridColuna_DataHora
-  Friend WithEvents Coluna_Vencimento_Editavel As IdealSoftDataGridColuna_Template
+  Friend WithEvents Coluna_Vencimento_Somente_Leitura As JaltaRioDataGridColuna_DataHora
+  Friend WithEvents Coluna_Vencimento_Editavel As JaltaRioDataGridColuna_Template
 
-  Friend WithEvents Coluna_Competencia As IdealSoftDataGridColuna_DataHora
-  Friend WithEvents Coluna_Valor As IdealSoftDataGridColuna_Numerica
-  Friend WithEvents Coluna_Desconto As IdealSoftDataGridColuna_Numerica
-  Friend WithEvents Coluna_Juro As IdealSoftDataGridColuna_Numerica
-  Friend WithEvents Coluna_Multa As IdealSoftDataGridColuna_Numerica
-  Friend WithEvents Coluna_Taxa_Protesto As IdealSoftDataGridColuna_Numerica
-  Friend WithEvents Coluna_Ajuste As IdealSoftDataGridColuna_Numerica
-  Friend WithEvents Coluna_Total As IdealSoftDataGridColuna_Numerica
+  Friend WithEvents Coluna_Competencia As JaltaRioDataGridColuna_DataHora
+  Friend WithEvents Coluna_Valor As JaltaRioDataGridColuna_Numerica
+  Friend WithEvents Coluna_Desconto As JaltaRioDataGridColuna_Numerica
+  Friend WithEvents Coluna_Juro As JaltaRioDataGridColuna_Numerica
+  Friend WithEvents Coluna_Multa As JaltaRioDataGridColuna_Numerica
+  Friend WithEvents Coluna_Taxa_Protesto As JaltaRioDataGridColuna_Numerica
+  Friend WithEvents Coluna_Ajuste As JaltaRioDataGridColuna_Numerica
+  Friend WithEvents Coluna_Total As JaltaRioDataGridColuna_Numerica
 
-  Friend WithEvents Coluna_Valor_RecPag As IdealSoftDataGridColuna_Numerica
-  Friend WithEvents Coluna_Data As IdealSoftDataGridColuna_DataHora
-  Friend WithEvents Coluna_Data_Efeticao As IdealSoftDataGridColuna_DataHora
+  Friend WithEvents Coluna_Valor_RecPag As JaltaRioDataGridColuna_Numerica
+  Friend WithEvents Coluna_Data As JaltaRioDataGridColuna_DataHora
+  Friend WithEvents Coluna_Data_Efeticao As JaltaRioDataGridColuna_DataHora
 
-  Friend WithEvents Coluna_Carne As IdealSoftDataGridColuna_Texto
-  Friend WithEvents Coluna_Nosso_Numero As IdealSoftDataGridColuna_Texto
+  Friend WithEvents Coluna_Carne As JaltaRioDataGridColuna_Texto
+  Friend WithEvents Coluna_Nosso_Numero As JaltaRioDataGridColuna_Texto
 
-  Friend WithEvents Coluna_Numero_Cheque As IdealSoftDataGridColuna_Texto
-  Friend WithEvents Coluna_Banco_Cheque As IdealSoftDataGridColuna_Texto
-  Friend WithEvents Coluna_Agencia_Cheque As IdealSoftDataGridColuna_Texto
-  Friend WithEvents Coluna_Praca_Cheque As IdealSoftDataGridColuna_Texto
-  Friend WithEvents Coluna_Terceiro_Cheque As IdealSoftDataGridColuna_Texto
+  Friend WithEvents Coluna_Numero_Cheque As JaltaRioDataGridColuna_Texto
+  Friend WithEvents Coluna_Banco_Cheque As JaltaRioDataGridColuna_Texto
+  Friend WithEvents Coluna_Agencia_Cheque As JaltaRioDataGridColuna_Texto
+  Friend WithEvents Coluna_Praca_Cheque As JaltaRioDataGridColuna_Texto
+  Friend WithEvents Coluna_Terceiro_Cheque As JaltaRioDataGridColuna_Texto
 
-  Friend WithEvents Coluna_Numero_Cartao As IdealSoftDataGridColuna_Texto
-  Friend WithEvents Coluna_Administradora As IdealSoftDataGridColuna_Texto
-  Friend WithEvents Coluna_Bandeira As IdealSoftDataGridColuna_Texto
+  Friend WithEvents Coluna_Numero_Cartao As JaltaRioDataGridColuna_Texto
+  Friend WithEvents Coluna_Administradora As JaltaRioDataGridColuna_Texto
+  Friend WithEvents Coluna_Bandeira As JaltaRioDataGridColuna_Texto
 
-  Friend WithEvents Coluna_Lote As IdealSoftDataGridColuna_Texto
+  Friend WithEvents Coluna_Lote As JaltaRioDataGridColuna_Texto
 
-  Friend WithEvents Coluna_Sequencia As IdealSoftDataGridColuna_Texto
-  Friend WithEvents Coluna_Nota As IdealSoftDataGridColuna_Texto
-  Friend WithEvents Coluna_Cupom As IdealSoftDataGridColuna_Texto
-  Friend WithEvents Coluna_Taxa As IdealSoftDataGridColuna_Numerica
+  Friend WithEvents Coluna_Sequencia As JaltaRioDataGridColuna_Texto
+  Friend WithEvents Coluna_Nota As JaltaRioDataGridColuna_Texto
+  Friend WithEvents Coluna_Cupom As JaltaRioDataGridColuna_Texto
+  Friend WithEvents Coluna_Taxa As JaltaRioDataGridColuna_Numerica
 
 
-  Friend WithEvents Coluna_Conta_Custodia_Desconto As IdealSoftDataGridColuna_Texto
-  Friend WithEvents Coluna_Fornecedor_Custodia_Desconto As IdealSoftDataGridColuna_Botao
+  Friend WithEvents Coluna_Conta_Custodia_Desconto As JaltaRioDataGridColuna_Texto
+  Friend WithEvents Coluna_Fornecedor_Custodia_Desconto As JaltaRioDataGridColuna_Botao
 
   ''' <summary>
   ''' The caixa, filial, plano de contas, centro de custo and tipo columns are template columns, not
   ''' typed ones. Their editing behaviour comes from their templates, not from a column type.
   ''' </summary>
-  Friend WithEvents Coluna_Caixa As IdealSoftDataGridColuna_Template
-  Friend WithEvents Coluna_Filial As IdealSoftDataGridColuna_Template
-  Friend WithEvents Coluna_Plano_Contas3 As IdealSoftDataGridColuna_Template
-  Friend WithEvents Coluna_Centro_Custo As IdealSoftDataGridColuna_Template
-  Friend WithEvents Coluna_Tipo_Recebido_Pago As IdealSoftDataGridColuna_Template
+  Friend WithEvents Coluna_Caixa As JaltaRioDataGridColuna_Template
+  Friend WithEvents Coluna_Filial As JaltaRioDataGridColuna_Template
+  Friend WithEvents Coluna_Plano_Contas3 As JaltaRioDataGridColuna_Template
+  Friend WithEvents Coluna_Centro_Custo As JaltaRioDataGridColuna_Template
+  Friend WithEvents Coluna_Tipo_Recebido_Pago As JaltaRioDataGridColuna_Template
 
 #End Region
 
 #Region "Botões"
 
   Friend WithEvents Grid_Margem_Botoes As Grid
-  Friend WithEvents B_Gravar As IdealSoftButton_Gravar
-  Friend WithEvents B_Novo As IdealSoftButton
-  Friend WithEvents B_Buscar As IdealSoftButton
-  Friend WithEvents B_Correcao As IdealSoftButton
-  Friend WithEvents B_Desefetivar As IdealSoftButton
-  Friend WithEvents B_Apagar As IdealSoftButton
-  Friend WithEvents B_Cheques As IdealSoftButton
-  Friend WithEvents B_Voltar As IdealSoftButton
+  Friend WithEvents B_Gravar As JaltaRioButton_Gravar
+  Friend WithEvents B_Novo As JaltaRioButton
+  Friend WithEvents B_Buscar As JaltaRioButton
+  Friend WithEvents B_Correcao As JaltaRioButton
+  Friend WithEvents B_Desefetivar As JaltaRioButton
+  Friend WithEvents B_Apagar As JaltaRioButton
+  Friend WithEvents B_Cheques As JaltaRioButton
+  Friend WithEvents B_Voltar As JaltaRioButton
 
 #End Region
 
 #Region "Menu"
 
   Friend WithEvents Menu_Opcoes As Menu
-  Friend WithEvents MenuItem_Opcoes As IdealSoftMenuItem
-  Friend WithEvents Menu_Configurar_Tela As IdealSoftMenuItem
+  Friend WithEvents MenuItem_Opcoes As JaltaRioMenuItem
+  Friend WithEvents Menu_Configurar_Tela As JaltaRioMenuItem
 
 #End Region
 

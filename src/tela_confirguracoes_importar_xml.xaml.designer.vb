@@ -32,30 +32,30 @@ Partial Public Class Tela_Confirguracoes_Importar_XML
     '''<summary>
     '''Radio_CST49 name field.
     '''</summary>
-    Friend WithEvents Radio_CST49 As Global.IdealSoftControls.IdealSoftRadioButton
+    Friend WithEvents Radio_CST49 As Global.JaltaRioControls.JaltaRioRadioButton
     
     '''<summary>
     '''Radio_CST_Entrada_Saida name field.
     '''</summary>
-    Friend WithEvents Radio_CST_Entrada_Saida As Global.IdealSoftControls.IdealSoftRadioButton
+    Friend WithEvents Radio_CST_Entrada_Saida As Global.JaltaRioControls.JaltaRioRadioButton
     
     '''<summary>
     '''Combo_Quantidade name field.
     '''</summary>
-    Friend WithEvents Combo_Quantidade As Global.IdealSoftControls.IdealSoftComboBox
+    Friend WithEvents Combo_Quantidade As Global.JaltaRioControls.JaltaRioComboBox
     
     '''<summary>
     '''Combo_ICMS name field.
     '''</summary>
-    Friend WithEvents Combo_ICMS As Global.IdealSoftControls.IdealSoftComboBox
+    Friend WithEvents Combo_ICMS As Global.JaltaRioControls.JaltaRioComboBox
     
     '''<summary>
     '''B_Gravar name field.
     '''</summary>
-    Friend WithEvents B_Gravar As Global.IdealSoftControls.IdealSoftButton_Gravar
+    Friend WithEvents B_Gravar As Global.JaltaRioControls.JaltaRioButton_Gravar
     
     '''<summary>
     '''B_Voltar name field.
     '''</summary>
-    Friend WithEvents B_Voltar As Global.IdealSoftControls.IdealSoftButton
+    Friend WithEvents B_Voltar As Global.JaltaRioControls.JaltaRioButton
 End Class

@@ -1,7 +1,7 @@
 Imports S9_Classe_Dados
 Imports S9_Funcoes
 Imports S9_DirtyChecker
-Imports IdealSoft_Classe_Dados
+Imports JaltaRio_Classe_Dados
 Imports System.Windows.Controls
 Imports System.Windows.Input
 Imports System.Windows
@@ -66,7 +66,7 @@ Partial Public Class Tela_Confirguracoes_Importar_XML
 
 #Region "Gravando"
 
-    Private Sub B_Gravar_Valida_Gravacao(sender As Object, e As IdealSoftControls.Valida_GravacaoEventArgs) Handles B_Gravar.Valida_Gravacao
+    Private Sub B_Gravar_Valida_Gravacao(sender As Object, e As JaltaRioControls.Valida_GravacaoEventArgs) Handles B_Gravar.Valida_Gravacao
 
         Try
 

@@ -17,21 +17,21 @@ Partial Public Class Tela_NFe_Complementar_Busca
     '''<summary>
     '''DataGrid_Busca Name Field
     '''</summary>
-    Friend WithEvents DataGrid_Busca As IdealSoftControls.IdealSoftDataGrid
+    Friend WithEvents DataGrid_Busca As JaltaRioControls.JaltaRioDataGrid
     
     '''<summary>
     '''B_Selecionar Name Field
     '''</summary>
-    Friend WithEvents B_Selecionar As IdealSoftControls.IdealSoftButton
+    Friend WithEvents B_Selecionar As JaltaRioControls.JaltaRioButton
     
     '''<summary>
     '''B_Novo Name Field
     '''</summary>
-    Friend WithEvents B_Novo As IdealSoftControls.IdealSoftButton
+    Friend WithEvents B_Novo As JaltaRioControls.JaltaRioButton
     
     '''<summary>
     '''B_Voltar Name Field
     '''</summary>
-    Friend WithEvents B_Voltar As IdealSoftControls.IdealSoftButton
+    Friend WithEvents B_Voltar As JaltaRioControls.JaltaRioButton
     
 End Class

@@ -17,6 +17,6 @@ Partial Public Class UC_NFe_Complementar_Dados_Nota
     '''<summary>
     '''Observacoes Name Field
     '''</summary>
-    Friend WithEvents Observacoes As IdealSoftControls.IdealSoftTextBox
+    Friend WithEvents Observacoes As JaltaRioControls.JaltaRioTextBox
     
 End Class

@@ -22,7 +22,7 @@ Partial Public Class UC_NFe_Complementar_Detalhes
     '''<summary>
     '''Datagrid_Itens Name Field
     '''</summary>
-    Friend WithEvents Datagrid_Itens As IdealSoftControls.IdealSoftDataGrid
+    Friend WithEvents Datagrid_Itens As JaltaRioControls.JaltaRioDataGrid
     
     '''<summary>
     '''Grid_Menu_Impostos Name Field
@@ -32,37 +32,37 @@ Partial Public Class UC_NFe_Complementar_Detalhes
     '''<summary>
     '''Slider_Menu Name Field
     '''</summary>
-    Friend WithEvents Slider_Menu As IdealSoftControls.IdealSoftSlider
+    Friend WithEvents Slider_Menu As JaltaRioControls.JaltaRioSlider
     
     '''<summary>
     '''Aba_Prod_Serv Name Field
     '''</summary>
-    Friend WithEvents Aba_Prod_Serv As IdealSoftControls.IdealSoftSliderItem
+    Friend WithEvents Aba_Prod_Serv As JaltaRioControls.JaltaRioSliderItem
     
     '''<summary>
     '''Aba_ICMS Name Field
     '''</summary>
-    Friend WithEvents Aba_ICMS As IdealSoftControls.IdealSoftSliderItem
+    Friend WithEvents Aba_ICMS As JaltaRioControls.JaltaRioSliderItem
     
     '''<summary>
     '''Aba_IPI Name Field
     '''</summary>
-    Friend WithEvents Aba_IPI As IdealSoftControls.IdealSoftSliderItem
+    Friend WithEvents Aba_IPI As JaltaRioControls.JaltaRioSliderItem
     
     '''<summary>
     '''Aba_PIS_COFINS Name Field
     '''</summary>
-    Friend WithEvents Aba_PIS_COFINS As IdealSoftControls.IdealSoftSliderItem
+    Friend WithEvents Aba_PIS_COFINS As JaltaRioControls.JaltaRioSliderItem
     
     '''<summary>
     '''Aba_Importacao Name Field
     '''</summary>
-    Friend WithEvents Aba_Importacao As IdealSoftControls.IdealSoftSliderItem
+    Friend WithEvents Aba_Importacao As JaltaRioControls.JaltaRioSliderItem
     
     '''<summary>
     '''Aba_Outros Name Field
     '''</summary>
-    Friend WithEvents Aba_Outros As IdealSoftControls.IdealSoftSliderItem
+    Friend WithEvents Aba_Outros As JaltaRioControls.JaltaRioSliderItem
     
     '''<summary>
     '''Grid_Host Name Field

@@ -2,7 +2,7 @@
 
 Imports S9_Funcoes
 Imports S9_Classes
-Imports IdealSoft_Funcoes
+Imports JaltaRio_Funcoes
 
 #End Region
 

@@ -1,9 +1,9 @@
 Imports System.ComponentModel
 Imports System.Data
 Imports System.Windows
-Imports IdealSoft_Funcoes.Observable
-Imports IdealSoft_Funcoes.IdealSoft.ViewModel
-Imports IdealSoftControls
+Imports JaltaRio_Funcoes.Observable
+Imports JaltaRio_Funcoes.JaltaRio.ViewModel
+Imports JaltaRioControls
 Imports S9_Ambiente
 Imports S9_Classes
 Imports S9_Classes.Relatorios_Fidelidade.ViewModel
@@ -16,7 +16,7 @@ Imports System.Windows.Input
 
 Namespace View.Tela_Rel_Saldo_Pontos
 Partial Public Class Tela_Rel_Saldo_Pontos
-    Inherits IdealSoftTela_Acoplavel
+    Inherits JaltaRioTela_Acoplavel
     Public Sub New()
         ' Esta chamada é exigida pelo designer.
         InitializeComponent()
