@@ -1,0 +1,18 @@
+Namespace Excecoes.Validacao
+
+    ''' <summary>
+    ''' Informes holds the text shown to the user: the list of what stopped the operation.
+    ''' </summary>
+    Public Class dotNET_Classic_Inarredavel
+        Inherits Exception
+
+        Public ReadOnly Property Informes As String
+
+        Public Sub New(Informes As String)
+            MyBase.New(Informes)
+            Me.Informes = Informes
+        End Sub
+
+    End Class
+
+End Namespace
