@@ -1,0 +1,171 @@
+Imports System.Data.Entity
+Imports System.Data.Entity.Infrastructure
+Imports JaltaRio_Classe_Dados
+Imports JaltaRio_Classe_Dados.Excecoes
+Imports Xunit
+
+Public Class JaltaRioClasse_Dados_Testes
+
+    Public Class Linha_Teste
+        Inherits BindableBase
+
+        Private _Ordem As Integer
+        Public Property Ordem As Integer
+            Get
+                Return _Ordem
+            End Get
+            Set(value As Integer)
+                SetProperty(_Ordem, value)
+            End Set
+        End Property
+
+        Private _Nome As String
+        Public Property Nome As String
+            Get
+                Return _Nome
+            End Get
+            Set(value As String)
+                SetProperty(_Nome, value)
+            End Set
+        End Property
+    End Class
+
+    ''' <summary>
+    ''' A context whose model is built without reaching a server: the provider version is given.
+    ''' </summary>
+    Public Class Contexto_Teste
+        Inherits DbContext
+
+        Private Class Versao_Fixa
+            Implements IManifestTokenResolver
+            Public Function ResolveManifestToken(connection As Common.DbConnection) As String Implements IManifestTokenResolver.ResolveManifestToken
+                Return "2008"
+            End Function
+        End Class
+
+        Shared Sub New()
+            AddHandler DbConfiguration.Loaded, Sub(s, e) e.ReplaceService(Of IManifestTokenResolver)(Function(Servico, Chave) New Versao_Fixa)
+            Database.SetInitializer(Of Contexto_Teste)(Nothing)
+        End Sub
+
+        Public Sub New(Conexao As String)
+            MyBase.New(New SqlClient.SqlConnection(Conexao), True)
+        End Sub
+
+        Protected Overrides Sub OnModelCreating(Modelo As DbModelBuilder)
+            Modelo.Entity(Of Linha_Teste)().HasKey(Function(L) L.Ordem)
+        End Sub
+    End Class
+
+    Private Shared Function Dados_Teste() As JaltaRioClasse_Dados(Of Linha_Teste, Contexto_Teste)
+        Return New JaltaRioClasse_Dados(Of Linha_Teste, Contexto_Teste)("Data Source=sem_servidor;Initial Catalog=teste", "")
+    End Function
+
+    <Fact>
+    Public Sub SetProperty_Avisa_So_Quando_O_Valor_Muda()
+        Dim Linha As New Linha_Teste
+        Dim Avisos As New List(Of String)
+        AddHandler Linha.PropertyChanged, Sub(s, e) Avisos.Add(e.PropertyName)
+
+        Linha.Nome = "A"
+        Linha.Nome = "A"
+        Linha.Ordem = 3
+
+        Assert.Equal({"Nome", "Ordem"}, Avisos)
+    End Sub
+
+    <Fact>
+    Public Sub Executa_Pesquisa_Le_Por_Paginas_E_Sabe_A_Ultima()
+        Dim Dados = Dados_Teste()
+        Dim Fonte = Enumerable.Range(1, 5).Select(Function(I) New Linha_Teste With {.Ordem = I}).ToList()
+        Dim Totais As New List(Of Integer)
+        AddHandler Dados.Pesquisa_Concluida, Sub(s, e) Totais.Add(e.Total_Registros)
+        Dados.Qtde_Por_Pagina = 2
+
+        Dados.Executa_Pesquisa(Fonte.AsQueryable(), 1)
+        Assert.Equal({1, 2}, Dados.Lista.Cast(Of Linha_Teste).Select(Function(L) L.Ordem))
+        Assert.False(Dados.Ultima_Pagina)
+
+        Dados.Proxima_Pagina()
+        Dados.Proxima_Pagina()
+        Assert.Equal(3, Dados.Pagina_Atual)
+        Assert.True(Dados.Ultima_Pagina)
+        Assert.Equal({5}, Dados.Lista.Cast(Of Linha_Teste).Select(Function(L) L.Ordem))
+
+        Dados.Proxima_Pagina(Acrescentar:=True)
+        Dados.Pagina_Anterior()
+        Assert.Equal(2, Dados.Pagina_Atual)
+        Assert.Equal({2, 2, 1, 2}, Totais)
+
+        Dados.Executa_Pesquisa(Nothing, 3, Acrescentar:=True, Sem_Evento:=True)
+        Assert.Equal({3, 4, 5}, Dados.Lista.Cast(Of Linha_Teste).Select(Function(L) L.Ordem))
+    End Sub
+
+    <Fact>
+    Public Sub Erro_Da_Pesquisa_Vai_No_Evento_E_So_E_Lancado_Se_Ninguem_Tratar()
+        Dim Dados = Dados_Teste()
+        Dim Falha = Enumerable.Range(1, 1).Select(Function(I) New Linha_Teste With {.Ordem = 10 \ (I - 1)}).AsQueryable()
+        Dim Tratar As Boolean = False
+        Dim Recebido As Exception = Nothing
+        AddHandler Dados.Pesquisa_Concluida, Sub(s, e)
+                                                 Recebido = e.Exception
+                                                 e.Handled = Tratar
+                                             End Sub
+
+        Assert.Throws(Of DivideByZeroException)(Sub() Dados.Executa_Pesquisa(Falha, 1))
+        Assert.IsType(Of DivideByZeroException)(Recebido)
+
+        Tratar = True
+        Dados.Executa_Pesquisa(Falha, 1)
+    End Sub
+
+    <Fact>
+    Public Sub Nova_Linha_E_Cancelar_Acompanham_A_Situacao_Da_Linha()
+        Dim Dados = Dados_Teste()
+        Assert.Equal(Situacao_Linha.Sem_Linha, Dados.Situacao_Linha)
+
+        Dados.Nova_Linha()
+        Dim Nova = Dados.Linha
+        Assert.True(Dados.Linha_Nova)
+        Assert.Equal(Situacao_Linha.Cadastrada_Incluida, Dados.Situacao_Linha)
+        Assert.Equal(EntityState.Added, Dados.Contexto_Linha.Entry(Nova).State)
+
+        Dados.Cancela_Alteracoes()
+        Assert.Null(Dados.Linha)
+        Assert.False(Dados.Linha_Nova)
+        Assert.Equal(Situacao_Linha.Sem_Linha, Dados.Situacao_Linha)
+        Assert.Equal(EntityState.Detached, Dados.Contexto_Linha.Entry(Nova).State)
+
+        ' A row never written is deleted without reaching the database.
+        Dados.Nova_Linha()
+        Dados.Apagar_Linha()
+        Assert.Null(Dados.Linha)
+        Assert.Equal(Situacao_Linha.Sem_Linha, Dados.Situacao_Linha)
+    End Sub
+
+    <Fact>
+    Public Sub Lista_Editavel_Leva_Ao_Contexto_As_Linhas_Incluidas_E_Retiradas()
+        Dim Dados = Dados_Teste()
+        Dados.Inicia_Lista_Editavel()
+        Dim Linha As New Linha_Teste With {.Ordem = 1}
+
+        Dados.Lista.Add(Linha)
+        Assert.Equal(EntityState.Added, Dados.Contexto_Lista.Entry(Linha).State)
+        Assert.True(Dados.Lista_Tem_Registros)
+
+        Dados.Lista.Remove(Linha)
+        Assert.Equal(EntityState.Detached, Dados.Contexto_Lista.Entry(Linha).State)
+    End Sub
+
+    <Fact>
+    Public Sub Falha_Sem_Erro_Do_Servidor_Vira_Falha_Insercao_Com_A_Causa()
+        Dim Causa As New DbUpdateException("falhou", New InvalidOperationException("detalhe"))
+
+        Dim Traduzida = JaltaRioClasse_Dados(Of Linha_Teste, Contexto_Teste).Traduz_Falha(Causa, True)
+
+        Assert.IsType(Of Falha_Insercao)(Traduzida)
+        Assert.Same(Causa, Traduzida.InnerException)
+        Assert.Contains("detalhe", Traduzida.Message)
+    End Sub
+
+End Class
