@@ -89,23 +89,6 @@ Partial Public Class ComponentLaunchScreen
     Partial Public Class Movimento_Lancar_Componentes_Industria
         Inherits BindableBase
 
-        ''' <summary>
-        ''' The product detail row is identified by its order, colour and size keys. The result maps
-        ''' each item that could not be added to the exception it raised.
-        ''' </summary>
-        Friend Async Function Carregar_Componentes_Produto_Composto _
-        (
-        Quantidade As Decimal
-        ) As Task(Of Dictionary(Of S9_Classes.Movimento_Item, Exception))
-            Return Await _Controlador.Carregar_Componentes_Produto_Composto _
-            (
-            Detalhe_Produto.Linha_Detalhe.Ordem,
-            _Detalhe_Produto.Linha_Detalhe.Ordem_Cor,
-            _Detalhe_Produto.Linha_Detalhe.Ordem_Tamanho,
-            Quantidade
-            )
-        End Function
-
     End Class
 
 End Class

@@ -126,18 +126,6 @@ Public Class ComponentLaunchScreen
 #End Region
 
 #Region "Ações Visuais"
-    Private Async Sub Confirmar()
-        If Await Modulo_Validacoes.Validar_Erros(Me) = 0 Then
-            ' The task completes only when the returned dictionary is empty, meaning no component
-            ' failed to load; otherwise the screen stays open. CDec converts using the current
-            ' culture.
-            If (Await _Controlador.Carregar_Componentes_Produto_Composto(CDec(Quantidade.Text))).Count = 0 Then
-                _Task.SetResult(New Object)
-            End If
-        Else
-            Await Modulo_Validacoes.Validar_Erros(Me)
-        End If
-    End Sub
     Private Sub Voltar()
         ' SetResult may be called only once per TaskCompletionSource; a second call, such as
         ' Escape after the task already completed, throws InvalidOperationException.

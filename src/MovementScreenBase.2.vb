@@ -57,7 +57,6 @@ Partial Public MustInherit Class MovementScreenBase
 
 
     Public Property Tela_Atalho As Tela_Movimento_Atalho Implements ITela_Movimento.Tela_Atalho
-    Public Event PropertyChanged As System.ComponentModel.PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
     ''' <summary>
     ''' The name must match the bound property's name exactly, or no binding refreshes. Me is always
     ''' the sender.

@@ -19,11 +19,7 @@ Partial Public MustInherit Class MovementScreenBase
     Inherits JaltaRioTela_Acoplavel
 
 #Region "Componentes TAB_PrincipaL"
-    Protected MustOverride Function Instanciar_UC_Movimento_Prod_Serv() As UC_Movimento_Prod_Serv
-    Protected MustOverride Function Instanciar_UC_Movimento_Recebimento_Pagamento(ByVal Ordem_Caixa As Int32) As ReceiptPaymentScreen
 
-    Public Property Exibir_Detalhes_Cli_For As Boolean
-    Public Property Exibir_Detalhes_Operacao As Boolean
 
     Public Sub Mostra_Oculta_Efetivacao()
         ' Stock panels are chosen by the first matching rule: a technical-parts operation follows

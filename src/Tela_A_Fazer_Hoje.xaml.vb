@@ -3,7 +3,6 @@ Imports System.Windows
 Public Class UC_A_Fazer_Hoje
 
 
-    WithEvents Controlador As ViewModel
 
     Private Sub Me_Unloaded(sender As Object, e As RoutedEventArgs) Handles Me.Unloaded
         ' Cleared on unload so the flag is only true while the panel is attached.

@@ -36,8 +36,5 @@ Public Class ClassificacaoAbcScreen
         Carregar_Tela()
     End Sub
 
-    Public Sub Carregar_Tela()
-
-    End Sub
 
 End Class

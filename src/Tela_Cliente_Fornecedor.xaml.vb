@@ -230,8 +230,6 @@ Partial Public Class Tela_Cli_For
 
 #Region " Propriedades Internas "
 
-    Public Property Anula_LostFocus_Codigo As Boolean
-
 #End Region
 
 End Class

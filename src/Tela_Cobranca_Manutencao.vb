@@ -318,15 +318,6 @@ Public Class Tela_Cobranca_Manutencao
 
     End Sub
 
-    Private Async Sub Pegar_Cobranca()
-
-        ' The list is refreshed only after the take-over completes, so it shows the new owner.
-        Await Task.Run(AddressOf Me.Controlador.Pegar_Cobranca)
-
-        Await Task.Run(Function() ManutencaoFinanceiro.PesquisarContasCobrancaAsync(Me.Controlador))
-
-    End Sub
-
     Private Sub B_Atualizar_Click(sender As Object, e As RoutedEventArgs) Handles B_Atualizar.Click
         Atualiza_Grid()
     End Sub

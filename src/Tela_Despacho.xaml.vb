@@ -75,16 +75,6 @@ Public Class DispatchScreen
 #Region "Métodos"
 
     ''' <summary>
-    ''' This is an Async Sub, so the caller does not wait for it. The list is refreshed by
-    ''' Despacho_Concluido, not here.
-    ''' </summary>
-    Private Async Sub Despachar()
-
-        Await Me.Controlador.Despachar(Tela_Enum)
-
-    End Sub
-
-    ''' <summary>
     ''' The spinner is shown before the search starts. Controlador_Pesquisa_Concluida removes it.
     ''' </summary>
     Public Sub Atualiza()

@@ -61,7 +61,7 @@ Partial Public Class Tela_Funcionarios
     ''' Ignored until Slider_Menu is loaded, so selections made while the control is being built
     ''' load nothing.
     ''' </summary>
-    Private Async Sub Slider_Menu_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
+    Private Async Sub Slider_Menu_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles Slider_Menu.SelectionChanged
 
         If Slider_Menu.IsLoaded Then
 

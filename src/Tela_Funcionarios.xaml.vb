@@ -885,10 +885,6 @@ Partial Public Class Tela_Funcionarios
 
     End Sub
 
-    Private Async Sub Slider_Menu_SelectionChanged(ByVal sender As Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs) Handles Slider_Menu.SelectionChanged
-
-    End Sub
-
 #End Region
 
     Private Sub Busca_Fotos()

@@ -2,9 +2,7 @@ Imports System.ComponentModel
 Partial Public Class CountSearchScreen
     Implements INotifyPropertyChanged
 
-    WithEvents Controlador As ViewModel
 
-    Public Event PropertyChanged(sender As Object, e As PropertyChangedEventArgs) Implements INotifyPropertyChanged.PropertyChanged
 
 
     ''' <summary>

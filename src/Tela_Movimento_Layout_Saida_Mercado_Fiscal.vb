@@ -664,10 +664,6 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado_Fiscal
         MyBase.Antes_Calcula_Acrescimo_Desconto()
     End Sub
 
-    Protected Overrides Sub Depois_Calcula_Acrescimo_Desconto()
-        MyBase.Depois_Calcula_Acrescimo_Desconto()
-    End Sub
-
 #End Region
 
 #Region " CANCELAMENTO "

@@ -219,10 +219,6 @@ Public Class Tela_Movimento_Prod_Serv_Fracionamento : Inherits JaltaRioControls.
         Controlador.Codigo_Produto = ""
     End Sub
 
-    Private Sub Button_Fracionar_Click(sender As Object, e As RoutedEventArgs) Handles Button_Fracionar.Click
-        Fracionar()
-    End Sub
-
     Private Sub Button_Limpar_Click(sender As Object, e As RoutedEventArgs) Handles Button_Limpar.Click
         ' Tracking is paused while fields are reset in code, then restarted afterwards.
         _DC.Pausado = True

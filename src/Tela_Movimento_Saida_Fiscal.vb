@@ -687,10 +687,6 @@ Partial Public Class Tela_Movimento_Saida_Fiscal
         MyBase.Antes_Calcula_Acrescimo_Desconto()
     End Sub
 
-    Protected Overrides Async Sub Depois_Calcula_Acrescimo_Desconto()
-        MyBase.Depois_Calcula_Acrescimo_Desconto()
-    End Sub
-
     Private Sub B_Cancelar_C_F_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Cancelar_C_F.MouseUp
         Try
             ' The screen is cleared only when the cancel returns True.

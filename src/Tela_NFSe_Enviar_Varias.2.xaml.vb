@@ -58,40 +58,6 @@ Partial Public Class Tela_NFSe_Enviar_Varias
 
 #Region "Botões da Tela"
 
-    Private Async Sub B_Retorno_Click(sender As Object, e As RoutedEventArgs)
-        Dim dlg As New System.Windows.Forms.OpenFileDialog
-
-        dlg.Filter = "XML (*.xml)|*.xml|Todos os Arquivos (*.*)|*.*"
-
-        ' Cancel and an empty file name both leave without reading anything.
-        If dlg.ShowDialog() = Forms.DialogResult.Cancel Then
-            Exit Sub
-        End If
-
-        If dlg.FileName = "" Then
-            Exit Sub
-        End If
-
-
-        If Not System.IO.File.Exists(dlg.FileName) Then
-            Exibir_Dialogo("Atenção", "Arquivo não encontrado.", B_Retorno, False)
-        End If
-
-        Dim Espera As New Espera_Circular
-
-        Try
-            ' The spinner is shown inside the Try, so a failure while reading the return file is
-            ' reported in a dialog.
-            Exibir_Tela(Espera, Tela_Raiz, Tela_em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
-            Await Controlador.Le_Retorno(dlg.FileName)
-        Catch ex As Exception
-            Exibir_Dialogo("Atenção", ex.Message, B_Retorno, False)
-        End Try
-
-        ' Runs after the Try, so the spinner is hidden whether Le_Retorno succeeds or fails.
-        Ocultar_Tela(Espera, 300, 0, True, Nothing, False, Nothing)
-    End Sub
-
 #End Region
 
 #Region "TX"

@@ -405,12 +405,6 @@ Public Class Tela_NFe_Complementar_Enviar_Varias
     End Sub
 
 
-    Private Async Sub B_Distribuicao_Click(sender As Object, e As RoutedEventArgs)
-
-        Controlador.Imprimir_Distribuicao()
-
-    End Sub
-
     Private Sub Menu_Opcoes_NFe_Click(sender As Object, e As RoutedEventArgs)
 
         ' Menu options are told apart by name string. Any other option is ignored.

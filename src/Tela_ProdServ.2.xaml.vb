@@ -22,8 +22,6 @@ Partial Public Class Tela_ProdServ
     Dim Abriu_Sem_Tela_Busca As Boolean
 
 
-    Public Property Controlador_Produtos As Classe_ProdServ
-
 
     'Variáveis de objetos
 

@@ -44,17 +44,11 @@ Partial Public Class Tela_ProdServ
 #Region "Propriedades"
 
 #Region "Controladores"
-       Public Property Controlador_Produtos As Classe_ProdServ
 	Public Overridable Property DChecker As S9_DirtyChecker.DirtyChecker
 
 #End Region
 
 #Region "Telas"
-       ''' <summary>
-       ''' Nothing when this screen is not hosted by a search screen. Options that open other
-       ''' screens then use Tela_Raiz and Tela_Em_Si of this screen.
-       ''' </summary>
-       Public ReadOnly Property Tela_Pai As Tela_Busca_Simples(Of S9DbContext, Prod_Serv, Prod_Serv_Busca, Classe_ProdServ, Tela_ProdServ)
 #End Region
 
 #End Region

@@ -739,14 +739,6 @@ Public Class ReceiptPaymentScreen
         End If
     End Function
 
-    Private Async Function Exibir_DialogoAsync(ByVal Titulo As String, _
-                                               ByVal Mensagem As String, _
-                                               ByVal Retorno_Foco As UIElement) As Task
-        ' InvokeAsync runs the dialog on the UI thread and the returned task completes when it has
-        ' run.
-        Await Dispatcher.InvokeAsync(Sub() Exibir_Dialogo(Titulo, Mensagem, Retorno_Foco)).Task
-    End Function
-
     Private Sub Exibir_Dialogo(ByVal Titulo As String, _
                                 ByVal Mensagem As String, _
                                 ByVal Retorno_Foco As UIElement, _

@@ -9,7 +9,6 @@ Public Class Tela_Rel_Cli_For_Normal
 
 #Region "Propriedades"
 
-    Public Event PropertyChanged(sender As Object, e As PropertyChangedEventArgs) Implements INotifyPropertyChanged.PropertyChanged
 
 #End Region
 End Class

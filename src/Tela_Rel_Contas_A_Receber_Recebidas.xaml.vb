@@ -443,69 +443,6 @@ Public Class Tela_Rel_Contas_A_Receber_Recebidas : Inherits JaltaRioTela_Acoplav
         Imprimir()
     End Sub
 
-    ''' <summary>
-    ''' The button is only re-enabled here, never disabled. Every path that ends normally, and
-    ''' every Catch, sets IsEnabled back to True. Ordenar is never assigned in this method, so
-    ''' every print call receives False. A Tipo_Relatorio other than Detalhado or Faturamento
-    ''' prints nothing and just closes the message.
-    ''' </summary>
-    Private Async Sub Imprimir()
-
-        Dim Dono As Object = btnImprimir
-        ' No buttons, with a progress circle. It is closed on every normal exit path below.
-        Dim Mensagem = CaixaMensagem("", GradeBotoes:=TipoBotoes.Vazio, Mostrar_Circulo_Progresso:=True)
-
-        Dim Ordenar As Boolean
-
-        Try
-            Select Case _Controlador.Tipo_Relatorio
-
-                Case Tipo_Relatorios_Contas.Detalhado
-                    Select Case _Controlador.Tipo
-
-                        Case Tipo_Relatorios_Contas_A_Pagar.Detalhe_por_NCM
-                            Await _Controlador.Imprimir_Entrada_X_Saida_Geral_Por_Filial_Detalhado_Por_NCM(Mensagem, Ordenar)
-                        Case Tipo_Relatorios_Contas_A_Pagar.Relatorio_por_Pedido
-                            Await _Controlador.Imprimir_Resumo_Detalhado_por_Filial_PorPedido(Mensagem, Ordenar)
-
-                        ' Case Else returns early after doing the same cleanup as the common
-                        ' tail below. The other cases fall through to that tail instead.
-                        Case Else
-                            Await _Controlador.Imprimir_Detalhado(Mensagem, Ordenar)
-                            btnImprimir.IsEnabled = True
-                            Mensagem.Fechar()
-                            Exit Sub
-                    End Select
-
-                Case Tipo_Relatorios_Contas.Faturamento
-
-                    Select Case _Controlador.Tipo
-
-                        Case Tipo_Relatorios_Contas_A_Pagar.Relatorio_por_Pedido
-                            Await _Controlador.Imprimir_Faturamento_Por_Pedido(Mensagem, Ordenar)
-                        Case Tipo_Relatorios_Contas_A_Pagar.Relatorio_de_OS
-                            Await _Controlador.Imprimir_Faturamento_Por_OS(Mensagem, Ordenar)
-                        Case Tipo_Relatorios_Contas_A_Pagar.Relatorio_de_Cupons_Vendidos
-                            Await _Controlador.Imprimir_Faturamento_Por_Cupom_Vendidos(Mensagem, Ordenar)
-                        Case Else
-                            Await _Controlador.Imprimir_Faturamento(Mensagem, Ordenar)
-                            btnImprimir.IsEnabled = True
-                            Mensagem.Fechar()
-                            Exit Sub
-                    End Select
-            End Select
-            btnImprimir.IsEnabled = True
-            Mensagem.Fechar()
-
-        Catch ex As Excecoes.Validacao.Campo_Obrigatorio_Branco
-            ' This is an Async Sub, so no exception may escape it. Each Catch shows the
-            ' message in a dialog instead. The three validation types get the "Atenção" title,
-            ' and anything else gets "Erro".
-            Dispatcher.Invoke(Sub()
-                                  Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Dono, Nothing, "", TextAlignment.Center, False, True, False)
-                                  btnImprimir.IsEnabled = True
-                              End Sub)
-
         Catch ex As Excecoes.Validacao.Campo_Corporate
             Dispatcher.Invoke(Sub()
                                   Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Dono, Nothing, "", TextAlignment.Center, False, True, False)

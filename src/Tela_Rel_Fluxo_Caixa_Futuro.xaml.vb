@@ -115,11 +115,6 @@ Partial Public Class FluxoCaixaFuturoScreen
     '
     '  Imprimir relatório
     '
-    Private Sub btnImprimir_Click(sender As Object, e As RoutedEventArgs) Handles btnImprimir.Click
-
-        Imprimir()
-
-    End Sub
 
     Private Async Sub Imprimir()
 

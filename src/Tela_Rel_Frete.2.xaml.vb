@@ -7,6 +7,5 @@ Public Class Tela_Rel_Frete
     Inherits JaltaRioControls.JaltaRioTela_Acoplavel
     Implements INotifyPropertyChanged
 
-    Public Event PropertyChanged(sender As Object, e As PropertyChangedEventArgs) Implements INotifyPropertyChanged.PropertyChanged
 
 End Class

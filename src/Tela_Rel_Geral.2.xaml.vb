@@ -7,6 +7,5 @@ Public Class Tela_Rel_Geral
     Inherits JaltaRioTela_Acoplavel
     Implements INotifyPropertyChanged
 
-    Public Event PropertyChanged As System.ComponentModel.PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
 
 End Class

@@ -16,15 +16,5 @@ Public Class UC_Aniversariantes
         Handles_Mensagens.Desconectar()
     End Sub
 
-    Dim _Controlador As ViewModel
-    Public Property Controlador As ViewModel
-        Set(value As ViewModel)
-            _Controlador = value
-
-        End Set
-        Get
-            Return _Controlador
-        End Get
-    End Property
 
 End Class

@@ -23,15 +23,5 @@ Public Class UC_Cartoes_Nao_Recebidos
         Acao_Interacao_Tela.Abrir_Manutencao(Me.Tela_Raiz, Me.Tela_Em_Si, Me.Controlador, "Financeiro.UC_Manutencao_Titulo", "Titulo", Handles_Mensagens.Contagem_Transacao, "CODIGO", False, Nothing)
     End Sub
 
-    Dim _Controlador As ViewModel
-    Public Property Controlador As ViewModel
-        Set(value As ViewModel)
-            _Controlador = value
-
-        End Set
-        Get
-            Return _Controlador
-        End Get
-    End Property
 
 End Class

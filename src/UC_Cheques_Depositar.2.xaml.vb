@@ -20,15 +20,5 @@ Public Class UC_Cheques_Depositar
         Acao_Interacao_Tela.Abrir_Manutencao(Me.Tela_Raiz, Me.Tela_Em_Si, Me.Controlador, "Financeiro.UC_Manutencao_Talao", "Talao", Handles_Mensagens.Codigo_Talao, "CODIGO", False, Nothing)
     End Sub
 
-    Dim _Controlador As ViewModel
-    Public Property Controlador As ViewModel
-        Set(value As ViewModel)
-            _Controlador = value
-
-        End Set
-        Get
-            Return _Controlador
-        End Get
-    End Property
 
 End Class

@@ -36,15 +36,6 @@ Public Class UC_Contagens_Abertas
         Acao_Interacao_Tela.Abrir_Manutencao(Me.Tela_Raiz, Me.Tela_Em_Si, Me.Controlador, "Estoque.Tela_Contagem_Estoque", "Contagem", Handles_Mensagens.Codigo_Contagem, "CODIGO", False, Nothing)
     End Sub
 
-    Dim _Controlador As ViewModel
-    Public Property Controlador As ViewModel
-        Set(value As ViewModel)
-            _Controlador = value
-        End Set
-        Get
-            Return _Controlador
-        End Get
-    End Property
 
 
 End Class

@@ -10,15 +10,5 @@ Public Class UC_Contas_Pagar
 
     End Sub
 
-    Dim _Controlador As ViewModel
-    Public Property Controlador As ViewModel
-        Set(value As ViewModel)
-            _Controlador = value
-
-        End Set
-        Get
-            Return _Controlador
-        End Get
-    End Property
 
 End Class

@@ -13,16 +13,6 @@ Public Class UC_Contas_Receber
     WithEvents Handles_Mensagens As New Handles_Mensagens
 
 
-    Dim _Controlador As ViewModel
-    Public Property Controlador As ViewModel
-        Set(value As ViewModel)
-            _Controlador = value
-
-        End Set
-        Get
-            Return _Controlador
-        End Get
-    End Property
 
     Private Sub Handles_Mensagens_solicita_interacao_tela(tela As Telas, e As Handles_Mensagens.Interacoes_Args) Handles Handles_Mensagens.solicita_interacao_tela
         ' Opens the same title screen as the unreceived cards panel, keyed by Contagem_Transacao.

@@ -17,16 +17,6 @@ Public Class UC_Contatos_Pendentes
         Handles_Mensagens.Desconectar()
     End Sub
 
-    Dim _Controlador As ViewModel
-    Public Property Controlador As ViewModel
-        Set(value As ViewModel)
-            _Controlador = value
-
-        End Set
-        Get
-            Return _Controlador
-        End Get
-    End Property
 
     Private Sub Handles_Mensagens_solicita_interacao_tela(tela As Telas, e As Handles_Mensagens.Interacoes_Args) Handles Handles_Mensagens.solicita_interacao_tela
         ' Only order and client requests are handled. Requests for any other screen are ignored.

@@ -7,18 +7,5 @@ Partial Public Class UC_Detalhes
     End Sub
 
 
-    Public Property Controlador As ViewModel
-        Set(value As ViewModel)
-            ' A Nothing assignment is ignored and the previous controller stays, so the controller
-            ' cannot be cleared this way.
-            If value Is Nothing Then Exit Property
-            _Controlador = value
-
-        End Set
-
-        Get
-            Return _Controlador
-        End Get
-    End Property
 
 End Class

@@ -29,18 +29,6 @@ Public Class UC_Funcionarios_Aniversariantes
 
     End Sub
 
-    Dim _Controlador As ViewModel
-    Public Property Controlador As ViewModel
-        Set(value As ViewModel)
-            _Controlador = value
-            ' Each assignment registers another reload handler on the controller. The panel then
-            ' searches again whenever the controller asks forms to reload.
-            Controlador.AddHandler_solicita_recarregar_form(AddressOf Recarregar_Form)
-        End Set
-        Get
-            Return _Controlador
-        End Get
-    End Property
 
     Sub Recarregar_Form(ByVal entidade As Object)
         ' Only changes to employee entities trigger a new search. Other entity types are ignored.

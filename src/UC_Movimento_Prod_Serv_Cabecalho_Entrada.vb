@@ -6,7 +6,7 @@ Partial Public Class UC_Movimento_Prod_Serv_Cabecalho_Entrada
     Inherits UC_Movimento_Prod_Serv_Cabecalho
 
     'Recupera os dados via cabeçalho.
-    Private Async Function Concluir_Adicionar(Adicionar As Boolean, Item As Movimento_Item) As Task
+    Protected Overrides Async Function Concluir_Adicionar(Adicionar As Boolean, Item As Movimento_Item) As Task
 
         'DETALHES
 #Region "Detalhes"
@@ -50,7 +50,7 @@ Partial Public Class UC_Movimento_Prod_Serv_Cabecalho_Entrada
 #End Region
 
         'Recupera o controlador com os dados
-        Await Me.ConcluirAdicionarBase(Adicionar, Item)
+        Await MyBase.Concluir_Adicionar(Adicionar, Item)
 
 
         'Aplica a regra de desconto do cliente

@@ -326,10 +326,6 @@ Partial Public Class UC_Movimento_Prod_Serv_Cabecalho_Entrada
         Return False
     End Function
 
-    Protected Overrides Async Function Concluir_Adicionar(Adicionou_Na_Lista As Boolean, Linha_Edicao As Movimento_Item) As Task
-        MyBase.Concluir_Adicionar(Adicionou_Na_Lista, Linha_Edicao)
-    End Function
-
     Protected Overrides Sub Exibir_Digita_Grade()
 
     End Sub

@@ -7,20 +7,12 @@ Partial Public Class UC_Movimento_Prod_Serv_Cabecalho_Saida
 
     Inherits UC_Movimento_Prod_Serv_Cabecalho
 
-    Async Sub Adicionar_Item()
-
-        ' The database connection is checked before the base add logic runs.
-        Me.Verifica_Conexao_Base_Dados()
-        Await Me.AdicionarItemBase()
-
-    End Sub
-
     ''' <summary>
     ''' Finishes an add or edit of an item. It keeps technician details if configured, hides the
     ''' item's optional fields, and starts a new line with default price table, salespeople and
     ''' commission earner. It then records the end time and shows the summary.
     ''' </summary>
-    Public Async Function Concluir_Adicionar(_Ja_Salvo As Boolean, _Item As Movimento_Item_Saida) As Task
+    Public Overloads Async Function Concluir_Adicionar(_Ja_Salvo As Boolean, _Item As Movimento_Item_Saida) As Task
 
         Dim _Detalhes_Tecnico1 As Classe_Codigo_Ordem
         Dim _Detalhes_Tecnico2 As Classe_Codigo_Ordem

@@ -8,7 +8,6 @@ Public Class UC_Passo_Ligacao_Visita
     ''' <summary>
     ''' Required by INotifyPropertyChanged so WPF bindings can observe this control.
     ''' </summary>
-    Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
 
 
 #Region "Operações Auxiliares"

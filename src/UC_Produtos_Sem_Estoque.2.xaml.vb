@@ -16,15 +16,5 @@ Public Class UC_Produtos_Sem_Estoque
     WithEvents Handles_Mensagens As New Handles_Mensagens
 
 
-    Dim _Controlador As ViewModel
-    Public Property Controlador As ViewModel
-        Set(value As ViewModel)
-            _Controlador = value
-
-        End Set
-        Get
-            Return _Controlador
-        End Get
-    End Property
 
 End Class

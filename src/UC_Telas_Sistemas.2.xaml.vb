@@ -20,15 +20,5 @@ Public Class UC_Telas_Sistemas
         Acao_Interacao_Tela.Abrir_Manutencao(Me.Tela_Raiz, Me.Tela_Em_Si, Me.Controlador, "Sistema.Tela_Solicitacao_Sistema", "Solicitacao_Sistema", Handles_Mensagens.Codigo_Solicitacao, "CODIGO", True, Nothing)
     End Sub
 
-    Dim _Controlador As ViewModel
-    Public Property Controlador As ViewModel
-        Set(value As ViewModel)
-            _Controlador = value
-
-        End Set
-        Get
-            Return _Controlador
-        End Get
-    End Property
 
 End Class

@@ -17,15 +17,5 @@ Public Class UC_Tipos_Protesto_Nao_Recebidos
 
 
 
-    Dim _Controlador As ViewModel
-    Public Property Controlador As ViewModel
-        Set(value As ViewModel)
-            _Controlador = value
-
-        End Set
-        Get
-            Return _Controlador
-        End Get
-    End Property
 
 End Class

@@ -43,7 +43,6 @@ Partial Public Class UC_Movimento_Importar_XML
     ''' Declared to satisfy INotifyPropertyChanged so WPF bindings can subscribe. Raise it with
     ''' the property name whenever a bound property changes.
     ''' </summary>
-    Public Event PropertyChanged(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs) Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
 
 #End Region
 
