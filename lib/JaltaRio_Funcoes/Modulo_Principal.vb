@@ -1,0 +1,13 @@
+Imports System.Threading.Tasks
+
+Public Module Modulo_Principal
+
+    ''' <summary>
+    ''' Runs Funcao on a worker thread; the caller awaits it.
+    ''' </summary>
+    Public Function Chama_Funcao_Assync(Funcao As Action) As Task
+        If Funcao Is Nothing Then Return Task.FromResult(0)
+        Return Task.Run(Funcao)
+    End Function
+
+End Module
