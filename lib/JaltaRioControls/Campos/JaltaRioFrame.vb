@@ -1,0 +1,9 @@
+Public Class JaltaRioFrame
+    Inherits ContentControl
+
+    #Region "Propriedades das telas"
+    ' Valores que as telas definem no XAML; os estilos e modelos do controle os leem.
+
+    #End Region
+
+End Class

@@ -1,0 +1,28 @@
+Public Class JaltaRioTitle
+    Inherits TextBlock
+
+    #Region "Propriedades das telas"
+    ' Valores que as telas definem no XAML; os estilos e modelos do controle os leem.
+
+    Public Shared ReadOnly TipoBordaProperty As DependencyProperty = DependencyProperty.Register("TipoBorda", GetType(String), GetType(JaltaRioTitle))
+    Public Property TipoBorda As String
+        Get
+            Return CType(GetValue(TipoBordaProperty), String)
+        End Get
+        Set(value As String)
+            SetValue(TipoBordaProperty, value)
+        End Set
+    End Property
+
+    Public Shared ReadOnly TextoProperty As DependencyProperty = DependencyProperty.Register("Texto", GetType(String), GetType(JaltaRioTitle))
+    Public Property Texto As String
+        Get
+            Return CType(GetValue(TextoProperty), String)
+        End Get
+        Set(value As String)
+            SetValue(TextoProperty, value)
+        End Set
+    End Property
+    #End Region
+
+End Class
