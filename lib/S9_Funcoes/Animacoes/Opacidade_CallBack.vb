@@ -1,0 +1,4 @@
+Namespace Animacoes
+    ''' <summary>Called when a show/hide animation has finished.</summary>
+    Public Delegate Sub Opacidade_CallBack()
+End Namespace

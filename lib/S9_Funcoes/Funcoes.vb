@@ -1,0 +1,192 @@
+Imports System.Collections
+Imports System.Reflection
+Imports System.Windows
+Imports System.Windows.Controls
+Imports System.Windows.Controls.Primitives
+Imports System.Windows.Media
+Imports System.Windows.Threading
+
+''' <summary>Small helpers of the screens: key filters, clicks on lists and grids, error marks, text and number helpers.</summary>
+Public Module Funcoes
+
+    Private _Dialogo_Linear As Window
+
+#Region "Teclas"
+
+    ''' <summary>Returns the typed text when it is made of digits (and, with Aceita_Sinal, a minus sign); "" rejects it.</summary>
+    Public Function Verifica_Tecla_Integer(Tecla As String, Optional Aceita_Sinal As Boolean = True) As String
+        If String.IsNullOrEmpty(Tecla) Then Return ""
+        For Each C As Char In Tecla
+            If Not (Char.IsDigit(C) OrElse (Aceita_Sinal AndAlso C = "-"c)) Then Return ""
+        Next
+        Return Tecla
+    End Function
+
+    ''' <summary>Returns the typed text when it may go into a code field: digits, and letters when Aceita_Letras; "" rejects it.</summary>
+    Public Function Verifica_Tecla_Codigo(Tecla As String, Optional Aceita_Letras As Boolean = True) As String
+        If String.IsNullOrEmpty(Tecla) Then Return ""
+        For Each C As Char In Tecla
+            If Not (Char.IsDigit(C) OrElse (Aceita_Letras AndAlso Char.IsLetter(C))) Then Return ""
+        Next
+        Return Tecla.ToUpperInvariant()
+    End Function
+
+    ''' <summary>True when the text is made of digits only.</summary>
+    Public Function Somente_Numeros(Texto As String) As Boolean
+        Return Not String.IsNullOrEmpty(Texto) AndAlso Texto.All(Function(C) Char.IsDigit(C))
+    End Function
+
+#End Region
+
+#Region "Cliques"
+
+    ''' <summary>True when the click fell on an item of a list (not on its empty area or scroll bar).</summary>
+    Public Function Verifica_Se_Clicou_ListBoxItem(e As RoutedEventArgs) As Boolean
+        Return Ancestral_Antes(Of ListBoxItem, ListBox)(TryCast(e.OriginalSource, DependencyObject))
+    End Function
+
+    ''' <summary>True when the click fell on a cell of a grid (not on a header, the empty area or a scroll bar).</summary>
+    Public Function Verifica_Se_Clicou_Celula_Grid(e As RoutedEventArgs) As Boolean
+        Return Ancestral_Antes(Of DataGridCell, DataGrid)(TryCast(e.OriginalSource, DependencyObject))
+    End Function
+
+    Private Function Ancestral_Antes(Of TItem As DependencyObject, TLista As DependencyObject)(Origem As DependencyObject) As Boolean
+        Dim Atual As DependencyObject = Origem
+        While Atual IsNot Nothing
+            If TypeOf Atual Is TItem Then Return True
+            If TypeOf Atual Is TLista OrElse TypeOf Atual Is ScrollBar Then Return False
+            Atual = If(TypeOf Atual Is Visual OrElse TypeOf Atual Is Media3D.Visual3D,
+                       VisualTreeHelper.GetParent(Atual), LogicalTreeHelper.GetParent(Atual))
+        End While
+        Return False
+    End Function
+
+#End Region
+
+#Region "Telas"
+
+    ''' <summary>Clears the error mark (Mensagem_Erro) of every control inside the element.</summary>
+    Public Sub Limpa_Mensagens_Erro(Elemento As DependencyObject)
+        If Elemento Is Nothing Then Exit Sub
+        Dim Vistos As New HashSet(Of DependencyObject)
+        Dim Pendentes As New Stack(Of DependencyObject)
+        Pendentes.Push(Elemento)
+        While Pendentes.Count > 0
+            Dim Atual As DependencyObject = Pendentes.Pop()
+            If Not Vistos.Add(Atual) Then Continue While
+            Dim Propriedade As PropertyInfo = Atual.GetType().GetProperty("Mensagem_Erro", BindingFlags.Public Or BindingFlags.Instance)
+            If Propriedade IsNot Nothing AndAlso Propriedade.CanWrite AndAlso Propriedade.PropertyType Is GetType(String) Then
+                Propriedade.SetValue(Atual, "")
+            End If
+            For Each Filho As Object In LogicalTreeHelper.GetChildren(Atual)
+                If TypeOf Filho Is DependencyObject Then Pendentes.Push(DirectCast(Filho, DependencyObject))
+            Next
+            If TypeOf Atual Is Visual Then
+                For i As Integer = 0 To VisualTreeHelper.GetChildrenCount(Atual) - 1
+                    Pendentes.Push(VisualTreeHelper.GetChild(Atual, i))
+                Next
+            End If
+        End While
+    End Sub
+
+    ''' <summary>Gives the focus to the element once the screen has finished what it is doing.</summary>
+    Public Sub Focar_Elemento(Elemento As UIElement)
+        If Elemento Is Nothing Then Exit Sub
+        Elemento.Dispatcher.BeginInvoke(DispatcherPriority.Input, New Action(Sub() Elemento.Focus()))
+    End Sub
+
+    ''' <summary>Shows a small window with a text and a running bar until Fecha_Dialogo_Linear.</summary>
+    Public Sub Carrega_Dialogo_Linear(Texto As String)
+        Fecha_Dialogo_Linear()
+        Dim Painel As New StackPanel With {.Margin = New Thickness(20)}
+        Painel.Children.Add(New TextBlock With {.Text = Texto, .TextWrapping = TextWrapping.Wrap, .Margin = New Thickness(0, 0, 0, 10)})
+        Painel.Children.Add(New ProgressBar With {.IsIndeterminate = True, .Height = 12})
+        _Dialogo_Linear = New Window With {.Content = Painel, .Width = 360, .SizeToContent = SizeToContent.Height,
+                                           .WindowStyle = WindowStyle.ToolWindow, .ResizeMode = ResizeMode.NoResize,
+                                           .ShowInTaskbar = False, .Topmost = True,
+                                           .WindowStartupLocation = WindowStartupLocation.CenterScreen}
+        If Application.Current IsNot Nothing AndAlso Application.Current.MainWindow IsNot Nothing AndAlso
+           Application.Current.MainWindow.IsVisible Then
+            _Dialogo_Linear.Owner = Application.Current.MainWindow
+            _Dialogo_Linear.WindowStartupLocation = WindowStartupLocation.CenterOwner
+        End If
+        _Dialogo_Linear.Show()
+    End Sub
+
+    Public Sub Fecha_Dialogo_Linear()
+        If _Dialogo_Linear Is Nothing Then Exit Sub
+        _Dialogo_Linear.Close()
+        _Dialogo_Linear = Nothing
+    End Sub
+
+#End Region
+
+#Region "Textos e listas"
+
+    ''' <summary>The value with zeros on the left up to the number of digits.</summary>
+    Public Function Formato_Para_Digitos(Valor As Object, Digitos As Integer) As String
+        Return Convert.ToString(Valor).Trim().PadLeft(Digitos, "0"c)
+    End Function
+
+    ''' <summary>The messages of the exception and of its inner exceptions, one per line.</summary>
+    Public Function Monta_String_Excecoes(Excecao As Exception) As String
+        Dim Linhas As New List(Of String)
+        Dim Atual As Exception = Excecao
+        While Atual IsNot Nothing
+            If Not Linhas.Contains(Atual.Message) Then Linhas.Add(Atual.Message)
+            Atual = Atual.InnerException
+        End While
+        Return String.Join(Environment.NewLine, Linhas)
+    End Function
+
+    ''' <summary>True for Nothing, DBNull, an empty or blank text and an empty list.</summary>
+    Public Function IsNullOrNothingOrEmpty(Valor As Object) As Boolean
+        If Valor Is Nothing OrElse TypeOf Valor Is DBNull Then Return True
+        If TypeOf Valor Is String Then Return String.IsNullOrWhiteSpace(CStr(Valor))
+        If TypeOf Valor Is IEnumerable Then Return Not DirectCast(Valor, IEnumerable).GetEnumerator().MoveNext()
+        Return False
+    End Function
+
+    ''' <summary>True when the list (or the Lista of a detail object) holds items.</summary>
+    Public Function Verifica_Lista_Limpa(Lista As Object) As Boolean
+        If Lista Is Nothing Then Return False
+        If TypeOf Lista Is IEnumerable AndAlso Not TypeOf Lista Is String Then Return DirectCast(Lista, IEnumerable).GetEnumerator().MoveNext()
+        Dim Propriedade As PropertyInfo = Lista.GetType().GetProperty("Lista")
+        If Propriedade IsNot Nothing Then Return Verifica_Lista_Limpa(Propriedade.GetValue(Lista))
+        Return True
+    End Function
+
+#End Region
+
+    ''' <summary>Menu helpers.</summary>
+    Public Class Menus
+        ''' <summary>Name of the menu item a click came from (the item itself or the one holding the clicked part).</summary>
+        Public Shared Function Retorna_Menu_Clicado(Origem As Object) As String
+            Dim Atual As DependencyObject = TryCast(Origem, DependencyObject)
+            While Atual IsNot Nothing
+                If TypeOf Atual Is MenuItem Then Return DirectCast(Atual, MenuItem).Name
+                Atual = If(TypeOf Atual Is Visual, VisualTreeHelper.GetParent(Atual), LogicalTreeHelper.GetParent(Atual))
+            End While
+            Return If(TypeOf Origem Is FrameworkElement, DirectCast(Origem, FrameworkElement).Name, "")
+        End Function
+    End Class
+
+    ''' <summary>Text helpers.</summary>
+    Public Class Manuseio_Strings
+        ''' <summary>The CPF/CNPJ without its punctuation (. - / and spaces); Somente_Digitos drops every other character too.</summary>
+        Public Shared Function Limpa_CPF_CNPJ(Texto As String, Optional Somente_Digitos As Boolean = True) As String
+            If Texto Is Nothing Then Return ""
+            If Somente_Digitos Then Return New String(Texto.Where(Function(C) Char.IsDigit(C)).ToArray())
+            Return Texto.Replace(".", "").Replace("-", "").Replace("/", "").Replace(" ", "")
+        End Function
+    End Class
+
+    ''' <summary>Money helpers.</summary>
+    Public Class Financeiras_Matematicas
+        ''' <summary>Rounds the value in place to the number of decimal places (0 to 3), halves away from zero.</summary>
+        Public Shared Sub Arredonda_Valor(ByRef Valor As Decimal, Casas_Decimais As Integer)
+            Valor = Math.Round(Valor, Math.Max(0, Math.Min(Casas_Decimais, 28)), MidpointRounding.AwayFromZero)
+        End Sub
+    End Class
+
+End Module
