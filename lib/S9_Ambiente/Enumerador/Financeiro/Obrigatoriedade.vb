@@ -1,0 +1,8 @@
+Namespace Enumerador.Financeiro
+
+    Public Enum Obrigatoriedade
+        Imprimir
+        Perguntar
+    End Enum
+
+End Namespace

@@ -1,0 +1,7 @@
+Namespace Enumerador.Financeiro
+
+    Public Enum Tipo_Cartao
+        Débito
+    End Enum
+
+End Namespace

@@ -1,0 +1,7 @@
+Namespace Enumerador
+
+    Public Enum Fiscal_Tipo_Imprime_MF
+        SINTETICO
+    End Enum
+
+End Namespace

@@ -1,0 +1,11 @@
+Namespace Enumerador
+
+    Public Enum Fisica_Juridica_Cliente
+        Fisica
+        JURIDICA
+        Física
+        Júridica
+        Estrangeiro
+    End Enum
+
+End Namespace

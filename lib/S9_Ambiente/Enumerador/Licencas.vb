@@ -1,0 +1,7 @@
+Namespace Enumerador
+
+    Public Enum Licencas
+        Modulos
+    End Enum
+
+End Namespace

@@ -1,0 +1,7 @@
+Namespace Enumerador.Movimento
+
+    Public Enum Desconto_Precos_Promocionais
+        Lancar_Desconto_Na_Diferenca
+    End Enum
+
+End Namespace

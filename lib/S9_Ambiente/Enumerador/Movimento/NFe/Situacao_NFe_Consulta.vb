@@ -1,0 +1,7 @@
+Namespace Enumerador.Movimento.NFe
+
+    Public Enum Situacao_NFe_Consulta
+        Cancelada
+    End Enum
+
+End Namespace

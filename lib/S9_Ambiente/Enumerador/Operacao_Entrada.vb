@@ -1,0 +1,28 @@
+Namespace Enumerador
+
+    Public Enum Operacao_Entrada
+        Devolucao_de_Mercadoria_de_Cliente
+        Pedido_de_Compra
+        Consignado
+        Devolucao_de_Cheques
+        Emprestimo
+        Pedido_Compra
+        Devolucao_Consignacao
+        Devolucao_Venda
+        Ativo_Imobilizado
+        Compra_Consignado
+        Devolucao_Consignado
+        Compra
+        Entrada_Compra
+        Entrada_Cessao_Tecnica
+        Entrada_Devolucao_Consignacao
+        Compras
+        Inicial
+        Fracionamento
+        Ordem_Servico
+        Inventario
+        Pre_Venda_Consignado
+        Clicou_Lupa
+    End Enum
+
+End Namespace

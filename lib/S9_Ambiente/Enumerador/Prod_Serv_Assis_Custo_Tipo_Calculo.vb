@@ -1,0 +1,7 @@
+Namespace Enumerador
+
+    Public Enum Prod_Serv_Assis_Custo_Tipo_Calculo
+        CALCULAR_SOBRE_PRECO_VENDA
+    End Enum
+
+End Namespace

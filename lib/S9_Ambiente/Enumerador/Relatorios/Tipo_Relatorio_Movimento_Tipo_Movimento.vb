@@ -1,0 +1,9 @@
+Namespace Enumerador.Relatorios
+
+    Public Enum Tipo_Relatorio_Movimento_Tipo_Movimento
+        Entrada
+        Entrada_Normal
+        Rel_Entradas
+    End Enum
+
+End Namespace

@@ -1,0 +1,7 @@
+Namespace Enumerador.Relatorios
+
+    Public Enum Tipo_Relatorio_Prod_Serv_Prod_Serv
+        Produto_E_Servico
+    End Enum
+
+End Namespace

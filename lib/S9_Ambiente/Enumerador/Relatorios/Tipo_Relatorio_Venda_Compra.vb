@@ -1,0 +1,7 @@
+Namespace Enumerador.Relatorios
+
+    Public Enum Tipo_Relatorio_Venda_Compra
+        Series
+    End Enum
+
+End Namespace

@@ -1,0 +1,7 @@
+Namespace Enumerador
+
+    Public Enum Situacao_Transferencia
+        Pendente
+    End Enum
+
+End Namespace

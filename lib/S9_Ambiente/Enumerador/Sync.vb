@@ -1,0 +1,7 @@
+Namespace Enumerador
+
+    Public Enum Sync
+        Modulos_Sync
+    End Enum
+
+End Namespace

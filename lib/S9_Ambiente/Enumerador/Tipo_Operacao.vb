@@ -1,0 +1,8 @@
+Namespace Enumerador
+
+    Public Enum Tipo_Operacao
+        Entrada
+        Saida
+    End Enum
+
+End Namespace

@@ -1,0 +1,8 @@
+Namespace Enumerador
+
+    Public Enum Tipo_Valor
+        Percentual
+        Igual
+    End Enum
+
+End Namespace
