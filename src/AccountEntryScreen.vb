@@ -11,17 +11,12 @@ Partial Public Class AccountEntryScreen
     Public ReadOnly Controlador As S9_Classes.Classe_Financeiro_Contas_Lancamento_v2
 
 #Region "   MEMBROS DE INSTANCIA    "
-    ''' <summary>
-    ''' Tela de configuração da tela
-    ''' </summary>
-    Private Property _Tela_Configuracao As System.Windows.Controls.UserControl
 
     Private _Tela_Cancelar As Tela_Contas_Pagar_Receber_Lancamento_Cancelar_Conta
     ''' <summary>
     ''' Tracks unsaved edits; cancelling an account is refused while it reports dirty.
     ''' </summary>
     Private WithEvents _DChecker As S9_DirtyChecker.DirtyChecker
-    Private Property _UC_Contas_Previstas As PayableReceivableForecastControl
 
 #End Region
 

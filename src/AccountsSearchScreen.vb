@@ -260,97 +260,46 @@ Partial Public Class AccountsSearchScreen
 #End Region
 
 #Region "Bandeira"
-    Friend WithEvents Bandeira_Busca As JaltaRioTextBox
-    Friend WithEvents Bandeira_Nome As JaltaRioTextBox
 #End Region
 
 #Region "Lote do Cartão"
-    Friend WithEvents Grid_Geral_Lote_Cartao As Grid
     ''' <summary>
     ''' In this group the word order is reversed: Check_Cartao_Lote and Grid_Cartao_Lote sit
     ''' under Grid_Geral_Lote_Cartao.
     ''' </summary>
-    Friend WithEvents Check_Cartao_Lote As JaltaRioCheckBox
-    Friend WithEvents Grid_Cartao_Lote As Grid
-    Friend WithEvents Cartao_Lote As JaltaRioTextBox
-    Friend WithEvents Cartao_Sem_Lote As JaltaRioCheckBox
 #End Region
 
 #Region "Conta Bancaria"
-    Friend WithEvents Grid_Geral_Conta_Bancaria As Grid
-    Friend WithEvents Check_Conta_Bancaria As JaltaRioCheckBox
-    Friend WithEvents Grid_Conta_Bancaria As Grid
-    Friend WithEvents Conta_Bancaria As JaltaRioTextBox
-    Friend WithEvents Conta_Bancaria_Nome As JaltaRioTextBox
 #End Region
 
 #Region "Plano de Contas"
-    Friend WithEvents Grid_Geral_Plano_Contas As Grid
-    Friend WithEvents Check_Plano_Contas As JaltaRioCheckBox
-    Friend WithEvents Grid_Plano_Contas As Grid
-    Friend WithEvents Plano_Contas_Busca As JaltaRioTextBox
-    Friend WithEvents Plano_Contas_Nome As JaltaRioTextBox
 #End Region
 
 #Region "Centro de Custos"
-    Friend WithEvents Grid_Geral_Centro_Custos As Grid
-    Friend WithEvents Check_Centro_Custos As JaltaRioCheckBox
-    Friend WithEvents Grid_Centro_Custos As Grid
-    Friend WithEvents Centro_Custos_Busca As JaltaRioTextBox
-    Friend WithEvents Centro_Custos_Nome As JaltaRioTextBox
 #End Region
 
 #Region "Competencia"
-    Friend WithEvents Grid_Geral_Competencia As Grid
-    Friend WithEvents Check_Competencia As JaltaRioCheckBox
-    Friend WithEvents Grid_Competencia As Grid
-    Friend WithEvents Competencia_Inicio As JaltaRioDatePicker
-    Friend WithEvents Competencia_Ate As JaltaRioDatePicker
 #End Region
 
 #Region "Conta"
-    Friend WithEvents Grid_Geral_Tipo_Conta As Grid
     ''' <summary>
     ''' In this group the checkbox is named Check_Tipo_Conta to match its container, while the
     ''' combo box itself is Tipo_Conta.
     ''' </summary>
-    Friend WithEvents Check_Tipo_Conta As JaltaRioCheckBox
-    Friend WithEvents Grid_Tipo_Conta As Grid
-    Friend WithEvents Tipo_Conta As JaltaRioComboBox
 
     ''' <summary>
     ''' Because these items are held as fields, code can compare Tipo_Conta.SelectedItem with
     ''' them by reference rather than by their displayed text.
     ''' </summary>
-    Friend WithEvents Todos As ComboBoxItem
-    Friend WithEvents Real As ComboBoxItem
-    Friend WithEvents Prevista As ComboBoxItem
 
 #End Region
 
 #Region "Banco"
-    Friend WithEvents Grid_Geral_Banco As Grid
-    Friend WithEvents Check_Banco As JaltaRioCheckBox
-    Friend WithEvents Grid_Banco As Grid
-    Friend WithEvents Banco_Busca As JaltaRioTextBox
-    Friend WithEvents Banco_Nome As JaltaRioTextBox
 #End Region
 
 #Region "Fornecedor da Custódia"
-    Friend WithEvents Grid_Geral_Fornecedor_Custodia As Grid
-    Friend WithEvents Check_Fornecedor_Custodia As JaltaRioCheckBox
-    Friend WithEvents Grid_Fornecedor_Custodia As Grid
-    Friend WithEvents Fornecedor_Custodia_Busca As JaltaRioTextBox
-    Friend WithEvents Fornecedor_Custodia_Nome As JaltaRioTextBox
 #End Region
 
-    Friend WithEvents Menu_Opcoes As Menu
-    Friend WithEvents MenuItem_Opcoes As JaltaRioMenuItem
-    Friend WithEvents Menu_Configurar_Tela As TextBlock
-    Friend WithEvents B_Buscar_Contas_Rec_Busca As JaltaRioButton
-    Friend WithEvents B_Limpar_Contas_Rec_Busca As JaltaRioButton
-    Friend WithEvents B_Cancelar_Contas_Rec_Busca As JaltaRioButton
-    Friend WithEvents B_Ler_Cheques_Rodape As JaltaRioButton
 #End Region
 
     ''' <summary>

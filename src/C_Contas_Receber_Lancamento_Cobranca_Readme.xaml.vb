@@ -1,9 +1,13 @@
 Imports JaltaRioControls
 
 ''' <summary>
-''' Declares no members; all behavior is inherited from JaltaRioTela_Acoplavel.
+''' The readme shown over the collection screen; all behavior is inherited from JaltaRioTela_Acoplavel.
 ''' </summary>
-Public Class BankAccountIdentificationScreen
+Public Class UC_Contas_Receber_Lancamento_Cobranca_Readme
 	Inherits JaltaRioTela_Acoplavel
+
+	Public Sub New(Tela_Raiz As Grid, Tela_Em_Si As Grid)
+		InitializeComponent()
+	End Sub
 
 End Class

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Inherits BindableBase, so its properties can notify bound views of changes.
 ''' </summary>
-Public Class Classe_Controle_Texto_Boleto
+Partial Public Class Classe_Controle_Texto_Boleto
     Inherits JaltaRio_Classe_Dados.BindableBase
 
 End Class

@@ -5,7 +5,7 @@ Imports S9_Excecao.Excecoes
 ''' <summary>
 ''' Placeholder for address lookup over Logradouros; declares no members.
 ''' </summary>
-Public Class Classe_Funcoes_Cep
+Partial Public Class Classe_Funcoes_Cep
     Inherits S9Classe_Dados(Of Logradouros)
 
 End Class

@@ -12,6 +12,6 @@ Imports S9_Utilitarios_Dados
 ''' <summary>
 ''' A plain UserControl, unlike the screens here built on JaltaRioTela_Acoplavel.
 ''' </summary>
-Public Class UC_Escritorio_Mensagem_Configuracao_Pastas
+Partial Public Class UC_Escritorio_Mensagem_Configuracao_Pastas
     Inherits UserControl
 End Class

@@ -6,7 +6,7 @@ Imports S9_Classes
 ''' Declares no members; all behaviour is inherited from Tela_Busca_Simples with these type
 ''' arguments.
 ''' </summary>
-Public Class Tela_Busca_ProdServ_Avancada
+Partial Public Class Tela_Busca_ProdServ_Avancada
    Inherits Tela_Busca_Simples(Of S9DbContext, Prod_Serv, Linha_Pesquisa_Avancada_Prod_Serv, Classe_ProdServ_Pesquisa_Avancada, Tela_ProdServ)
 
 End Class

@@ -40,7 +40,7 @@ Partial Public Class Tela_Cotacoes
     ''' Declared WithEvents, so handlers bound with Handles follow each new object assigned to this
     ''' field.
     ''' </summary>
-    Dim WithEvents _Cotacao As BetaDB.Cotacoes
+    Dim WithEvents _Cotacao_Selecionada As BetaDB.Cotacoes
 
 #End Region
 
@@ -56,7 +56,7 @@ Partial Public Class Tela_Cotacoes
             Grid_Listagem.SelectedItem = _Tela_Pai.Controlador.Controlador_Cotacoes.Linq_Cotacao
 
             'pega o objeto linq associado a fatura para trazer somente os itens daquela fatura
-            _Cotacao = Grid_Listagem.SelectedItem
+            _Cotacao_Selecionada = Grid_Listagem.SelectedItem
 
             ' Tooltip em campos
             Atribui_Tooltips()

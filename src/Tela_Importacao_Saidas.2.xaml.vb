@@ -8,8 +8,6 @@ Partial Public Class Tela_Importacao_Saidas
 
 #Region "Controles"
 
-    Private _Controlador As New Controlador_Importacao_Saidas
-
 #End Region
 
 #Region "Métodos"

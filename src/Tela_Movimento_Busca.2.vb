@@ -7,7 +7,7 @@ Imports S9_Utilitarios_Dados
 ''' <summary>
 ''' Abstract search screen whose controller type must derive from Classe_Movimento.
 ''' </summary>
-Public MustInherit Class Tela_Movimento_Busca(Of Tipo_Controlador As Classe_Movimento)
+Partial Public MustInherit Class Tela_Movimento_Busca(Of Tipo_Controlador As Classe_Movimento)
     Inherits MovementSearchScreen
 
 End Class

@@ -19,8 +19,6 @@ Imports S9_Classes.Fiscal.Pessoa.Consulta_CPF_CNPJ_Receita_WS
 Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     Inherits JaltaRioControls.JaltaRioTela_Acoplavel
 
-    Friend WithEvents Tela_Raiz As System.Windows.Controls.Grid
-    Friend WithEvents Tela_Em_Si As System.Windows.Controls.Grid
 
     Public Sub Verificar_Necessidade_Tela_Inicio() Implements ITela_Pai_Menu_Fiscal.Verificar_Necessidade_Tela_Inicio
         'Implementar aqui uma regra de negócio que determina a mostragem de uma tela inicial ao usário.

@@ -45,7 +45,6 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
     Protected WithEvents _UC_Observacoes_Carne As New ObservacoesCarneControl
 
-    Private _Usar_Tela_Inicio As Boolean = True 'Desabilitar apenas em Layout de Restaurante
 
     'Controles da tela
 #End Region

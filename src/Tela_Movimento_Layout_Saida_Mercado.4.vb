@@ -23,7 +23,6 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 #Region "Membros"
 
     Friend WithEvents Button_Troca_Operacao As JaltaRioControls.JaltaRioButton
-    Friend WithEvents Cabecalho As JaltaRioControls.JaltaRioCabecalho
     Friend WithEvents TextBlockExibicao_Sequencia As JaltaRioControls.JaltaRioTextBlockExibicao
     Friend WithEvents TextBox_Sequencia As JaltaRioControls.JaltaRioTextBox
     Friend WithEvents Obs_Fiscais As Border

@@ -35,13 +35,6 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
 #Region "Variáveis"
 
-    Friend WithEvents Tela_Raiz As System.Windows.Controls.Grid
-    Friend WithEvents Tela_Em_Si As System.Windows.Controls.Grid
-    Friend WithEvents B_Gravar As System.Windows.Controls.Button
-    Friend WithEvents Gerar_Arquivo_Transferencia As System.Windows.Controls.TextBlock
-    Friend WithEvents Sangria As System.Windows.Controls.TextBlock
-    Friend WithEvents Fechar_Dia As System.Windows.Controls.TextBlock
-    Friend WithEvents B_NFe As System.Windows.Controls.Border
 
 #End Region
 
@@ -557,7 +550,6 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
 #Region "Tela Atalhos Troca"
 
-    Protected WithEvents _Tela_Atalhos_Troca As Tela_Movimento_Atalho_Troca
 
     Private Sub Abrir_Tela_Atalhos_Troca()
 

@@ -237,7 +237,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 #End Region
 
 #Region "Usar_Tela_Inicio"
-    Public Overridable Property Usar_Tela_Inicio As Boolean
+    Public Overridable Property Usar_Tela_Inicio As Boolean = True
 
 #End Region
 

@@ -69,7 +69,6 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     ''' IComponentConnector. Each one is Nothing until then, so no code may use them before the
     ''' markup has loaded. The names here and in the markup must stay in step.
     ''' </summary>
-    Friend WithEvents Grid_Conteudo As System.Windows.Controls.Grid
     Friend WithEvents TextBox_Prazo_Maximo_Reserva As JaltaRioControls.JaltaRioTextBoxNumerico
     Friend WithEvents Grid_Conteudo_Reservas As System.Windows.Controls.Grid
     Friend WithEvents Borda_Seta_Reservas_Abertas As System.Windows.Controls.Border

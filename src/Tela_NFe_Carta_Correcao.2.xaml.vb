@@ -3,8 +3,6 @@ Public Class Tela_NFe_Carta_Correcao
 #Region "Propriedades"
     Public Property Id_NFe_Cabecalho As Integer
 
-    Public Controlador As S9_Classes.Controladores.Controlador_C_Nfe_Nfe_Cabecalho
-
     '--------------------------------- Lógica do DataGrid de Edição/Nova Carta de Correção
     Public WithEvents _UC_Edicao As UC_Incluir_Editar_Carta_Correcao
 #End Region

@@ -15,12 +15,6 @@ Partial Public Class Tela_ProdServ
     Implements ITela_Edicao_Local
 
 
-    ''' <summary>
-    ''' Set when the screen is shown without _Tela_Pai, which changes how Voltar and the header
-    ''' close behave.
-    ''' </summary>
-    Dim Abriu_Sem_Tela_Busca As Boolean
-
 
 
     'Variáveis de objetos

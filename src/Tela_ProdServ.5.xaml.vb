@@ -44,7 +44,6 @@ Partial Public Class Tela_ProdServ
 #Region "Propriedades"
 
 #Region "Controladores"
-	Public Overridable Property DChecker As S9_DirtyChecker.DirtyChecker
 
 #End Region
 

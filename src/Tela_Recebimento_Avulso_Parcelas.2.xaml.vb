@@ -3,7 +3,7 @@ Imports System.Windows.Controls
 ''' <summary>
 ''' This class has no members of its own and only derives from UserControl.
 ''' </summary>
-Public Class Tela_Recebimento_Avulso_Parcelas
+Partial Public Class Tela_Recebimento_Avulso_Parcelas
     Inherits UserControl
 
 End Class

@@ -338,15 +338,3 @@ Public Class UC_Adicionar_Funcionarios_Gravavel
 #End Region
 
 End Class
-
-''' <summary>
-''' This carries the chosen employees to the Antes_Fechar handler.
-''' </summary>
-Public Class Adicionar_Funcionarios_EventArgs
-
-    Public Sub New(ByVal funcionarios_gravados As IEnumerable(Of FuncionariosBase))
-        Me.Funcionarios_Gravados = funcionarios_gravados
-    End Sub
-
-    Public Property Funcionarios_Gravados As IEnumerable(Of FuncionariosBase)
-End Class

@@ -4,7 +4,7 @@ Imports S9_Funcoes
 ''' <summary>
 ''' Control for generating FCI tax content files, a plain UserControl.
 ''' </summary>
-Public Class UC_Arquivo_FCI_Gerar
+Partial Public Class UC_Arquivo_FCI_Gerar
     Inherits UserControl
 
 End Class

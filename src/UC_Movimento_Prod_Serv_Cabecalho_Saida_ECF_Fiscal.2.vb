@@ -6,7 +6,7 @@ Imports S9_Classes
 Imports S9_Excecao
 Imports S9_Funcoes
 Imports S9_Utilitarios_Dados
-Public Class UC_Movimento_Prod_Serv_Cabecalho_Saida_ECF_Fiscal
+Partial Public Class UC_Movimento_Prod_Serv_Cabecalho_Saida_ECF_Fiscal
     Inherits UC_Movimento_Prod_Serv_Cabecalho_Saida_Fiscal
 
     Protected Overrides Async Function Mudando_Para_Adicionando() As Task

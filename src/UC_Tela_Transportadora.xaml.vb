@@ -54,8 +54,6 @@ Public Class UC_Tela_Transportadora
     ''' <remarks></remarks>
     Private WithEvents _Dialogo_Copiar As S9_Funcoes.Dialogo
 
-    Private _Tela_Pai As Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Funcionarios, S9_Classe_Dados.Funcionarios, S9_Classes.Classe_Funcionarios, Tela_Funcionarios)
-
     Private WithEvents _Pesquisa_Transporte As Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Frete, Frete_Transportadora_Busca, S9_Classes.Classe_Frete_Transportadora, UC_Tela_Transportadora)
 
     ''' <summary>
