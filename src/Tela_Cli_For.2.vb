@@ -457,4 +457,20 @@ Partial Public Class Tela_Cli_For
 
 #End Region
 
+    ''' <summary>
+    ''' After the save error dialog closes, selects the register tab that holds the field in error and
+    ''' puts the focus on that field.
+    ''' </summary>
+    Friend Class MenuSelectionHandler
+
+        Public Screen As Tela_Cli_For
+        Public TargetControl As System.Windows.Controls.Control
+        Public HostView As System.Windows.Controls.UserControl
+
+        Public Sub OnMenuSelection(d As S9_Funcoes.Dialogo, args As S9_Funcoes.Dialogo_Concluido_EventArgs)
+            Screen.Slider_Menu.Seleciona_UserControl(Of System.Windows.Controls.UserControl)(HostView, TargetControl)
+        End Sub
+
+    End Class
+
 End Class

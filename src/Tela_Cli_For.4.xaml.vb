@@ -1,11 +1,12 @@
 Imports S9_Classe_Dados
 
+Public Delegate Sub Editar_TerminouEventHandler()
+
+Public Delegate Sub Fechou_TelaEventHandler()
+
 Partial Public Class Tela_Cli_For
     Inherits System.Windows.Controls.UserControl
 
-    Public Delegate Sub Editar_TerminouEventHandler()
-
-    Public Delegate Sub Fechou_TelaEventHandler()
 
     ''' <summary>
     ''' Only this handler type receives the Cli_For record involved.

@@ -390,6 +390,11 @@ Partial Public Class Tela_Movimento_Saida
         End Sub
     End Class
 
+    ''' <summary>
+    ''' The step a guard runs on the sale's controller once its check passes.
+    ''' </summary>
+    Friend Delegate Sub MovimentoControllerAction(Of T)(Controlador As T)
+
     Friend Class CashWithdrawalGuard
         Public AfterAction As UiCallback
         Public Corporate As Boolean

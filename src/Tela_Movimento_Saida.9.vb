@@ -556,6 +556,34 @@ Partial Public Class Tela_Movimento_Saida
 
         End Class
 
+        Friend Class BoletoOpenCallbacks
+
+            Public Context As BoletoBatchHandlers
+            Public BoletoGenerator As Classe_Gera_Boletos
+
+            Public Sub OpenBoletosAndHide()
+                ' The generated slips open first; the spinner then fades out and focus goes back.
+                BoletoGenerator.Abrir_Boletos()
+                Modulo_Animacoes.Ocultar_Tela(Context.Spinner, 50, 0, True, Nothing, False, Nothing)
+                Context.FocusControl.Focus()
+            End Sub
+
+        End Class
+
+        Friend Class ProgressUpdater
+
+            Public Percent As Integer
+            Public Current As Integer
+            Public Total As Integer
+            Public Owner As BoletoBatchHandlers
+
+            Public Sub UpdateProgress()
+                Owner.Spinner.Mensagem.Text = Percent & "%"
+                Owner.Spinner.Mensagem_Auxilixar.Text = "Gerando " & Current & " de " & Total & " boletos."
+            End Sub
+
+        End Class
+
     End Class
 
 #End Region

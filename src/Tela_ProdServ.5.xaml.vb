@@ -207,7 +207,7 @@ Partial Public Class Tela_ProdServ
 
                            'Se foi iniciado pela 1 vez, não foi salvo mas o usuário clicou em iniciar estoque, tem que voltar para o registro.
 
-                           Slider_Menu.Seleciona_UserControl(Of RegistrationTab)(Nothing)
+                           Slider_Menu.Seleciona_UserControl(Of FractionalStockScreen)(Nothing)
 
                            Dialogo.Exibir(Tela_Raiz,
                                           Tela_Em_Si,
@@ -219,7 +219,7 @@ Partial Public Class Tela_ProdServ
 
                            'Se foi iniciado pela 1 vez, não foi salvo mas o usuário clicou em iniciar estoque, tem que voltar para o registro.
 
-                           Slider_Menu.Seleciona_UserControl(Of RegistrationTab)(Nothing)
+                           Slider_Menu.Seleciona_UserControl(Of FractionalStockScreen)(Nothing)
 
                            Dialogo.Exibir(Tela_Raiz,
                                           Tela_Em_Si,

@@ -127,7 +127,7 @@ Partial Public Class Tela_ProdServ
         If Novo_Codigo = 0 Then
             DChecker.Pausado = True
 
-            Slider_Menu.Seleciona_UserControl(Of RegistrationTab)(Aba_Cadastrais.UserControl, Nothing)
+            Slider_Menu.Seleciona_UserControl(Of FractionalStockScreen)(Aba_Cadastrais.UserControl, Nothing)
 
             Ajusta_Menu_Slider()
 
@@ -234,7 +234,7 @@ Partial Public Class Tela_ProdServ
         If Controlador_Produtos.Linha.Ordem = 0 Then
 
             ' A new item gets only the registration tab until it is saved.
-            Slider_Menu.Habilita_Desabilita_Items(Of RegistrationTab)(False, Nothing)
+            Slider_Menu.Habilita_Desabilita_Items(Of FractionalStockScreen)(False, Nothing)
 
             If Not _Servico Then
                 ' The tax tab is opened early for a new item when Corporate is enabled and NCM or
@@ -259,7 +259,7 @@ Partial Public Class Tela_ProdServ
             Slider_Menu.Retorna_Item(Of SerialLotTab)(Nothing).IsEnabled = Not _Servico
             Slider_Menu.Retorna_Item(Of ComponentsTab)(Nothing).IsEnabled = Not _Servico
             Slider_Menu.Retorna_Item(Of StockTab)(Nothing).IsEnabled = Not _Servico
-            Slider_Menu.Retorna_Item(Of PricingTab)(Nothing).IsEnabled = Not _Servico
+            Slider_Menu.Retorna_Item(Of ProdServAuditScreen)(Nothing).IsEnabled = Not _Servico
             Slider_Menu.Retorna_Item(Of ProductAttributesTab)(Nothing).IsEnabled = Not _Servico
             Slider_Menu.Retorna_Item(Of ProductImagesTab)(Nothing).IsEnabled = Not _Servico
 

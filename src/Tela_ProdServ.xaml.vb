@@ -18,7 +18,7 @@ Partial Public Class Tela_ProdServ
     Private WithEvents _DChecker_Valores As DirtyChecker
 
 #Region "Eventos"
-    Public Event Gravou_Prod As Gravou_ProdEventHandler
+    Public Event Gravou_Prod(Prod_Serv As Prod_Serv)
 
 #End Region
 
@@ -40,7 +40,7 @@ Partial Public Class Tela_ProdServ
         End Set
     End Property
 
-    Public ReadOnly Property UC_Cadastrais As RegistrationTab
+    Public ReadOnly Property UC_Cadastrais As FractionalStockScreen
         Get
             Return _UC_Cadastrais
         End Get
@@ -136,7 +136,7 @@ Partial Public Class Tela_ProdServ
         End Get
     End Property
 
-    Dim _UC_Cadastrais As RegistrationTab
+    Dim _UC_Cadastrais As FractionalStockScreen
     Dim _UC_Adicionais As ProdServAdicionaisView
     Dim _UC_Precos As ProdServEditScreen
     Dim _UC_Impostos As ProdServImpostosPanel
@@ -147,7 +147,7 @@ Partial Public Class Tela_ProdServ
     Private WithEvents _UC_Fotos As ProductPhotosControl
     Dim _UC_Localizacao As ProdServLocalizacaoPanel
     Public _UC_Estoque As MinIdealStockControl
-    Dim _UC_Calculo_Preco As PricingTab
+    Dim _UC_Calculo_Preco As ProdServAuditScreen
     Dim _UC_Industria As IndustryPanel
     Dim _UC_Web As ExportWebControl
     Dim _UC_Precos_Faixa As PriceRangeEditor
@@ -203,7 +203,7 @@ Partial Public Class Tela_ProdServ
     Friend WithEvents Grid_Menu As Global.System.Windows.Controls.Grid
     Friend WithEvents Slider_Menu As Global.JaltaRioControls.JaltaRioSlider
     Friend WithEvents Aba_Cadastrais As Global.JaltaRioControls.JaltaRioSliderItem
-    Friend WithEvents UC_ProdServ_Cadastrais1 As RegistrationTab
+    Friend WithEvents UC_ProdServ_Cadastrais1 As FractionalStockScreen
     Friend WithEvents Aba_Adicionais As Global.JaltaRioControls.JaltaRioSliderItem
     Friend WithEvents Aba_Precos As Global.JaltaRioControls.JaltaRioSliderItem
     Friend WithEvents Aba_Impostos As Global.JaltaRioControls.JaltaRioSliderItem
@@ -292,7 +292,7 @@ Partial Public Class Tela_ProdServ
 
         ' Each panel receives this screen as Tela_Pai so it can reach the shared controller and
         ' the screen's state.
-        _UC_Cadastrais = Slider_Menu.Retorna_UserControl(Of RegistrationTab)()
+        _UC_Cadastrais = Slider_Menu.Retorna_UserControl(Of FractionalStockScreen)()
         _UC_Cadastrais.Tela_Pai = Me
         _UC_Adicionais = Slider_Menu.Retorna_UserControl(Of ProdServAdicionaisView)()
         _UC_Adicionais.Tela_Pai = Me
@@ -315,7 +315,7 @@ Partial Public Class Tela_ProdServ
         _UC_Info_Fiscal.Tela_Pai = Me
         _UC_Estoque = Slider_Menu.Retorna_UserControl(Of MinIdealStockControl)()
         _UC_Estoque.Tela_Pai = Me
-        _UC_Calculo_Preco = Slider_Menu.Retorna_UserControl(Of PricingTab)()
+        _UC_Calculo_Preco = Slider_Menu.Retorna_UserControl(Of ProdServAuditScreen)()
         _UC_ProdServ_Similares = Slider_Menu.Retorna_UserControl(Of ProdServSimilaresControl)()
         _UC_ProdServ_Similares.Tela_Pai = Me
         _UC_Industria = Slider_Menu.Retorna_UserControl(Of IndustryPanel)()

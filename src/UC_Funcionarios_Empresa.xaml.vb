@@ -36,10 +36,10 @@ Public Class UC_Funcionarios_Empresa
 
     End Sub
 
-    Private dlc As Ajuda_Vale_Funcionarios
+    Private dlc As Ajuda_Vales_Funcionarios
     Private Sub B_Ajuda_Vale_Funcionarios_MouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles B_Ajuda_Vale_Funcionarios.MouseUp
         If dlc Is Nothing OrElse dlc.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechando Then
-            dlc = New Ajuda_Vale_Funcionarios
+            dlc = New Ajuda_Vales_Funcionarios
             dlc.Mostrar(Me, B_Ajuda_Vale_Funcionarios)
         End If
 
