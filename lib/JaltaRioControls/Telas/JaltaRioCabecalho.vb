@@ -2,7 +2,10 @@
 ''' Header of a screen: icon, title and subtitle, the screen's own content slots, and the buttons that dock or
 ''' undock, minimise, maximise/restore and close the screen. Each action first raises its Antes_ event
 ''' (ControleTelaEventArgs.Cancelar stops it) and, for dock/undock/close, its Depois_ event when done.
+''' Elements written inside the header (Itens) go to its left, centre or right (JaltaRioCabecalho_Item.Alinhamento,
+''' JaltaRioCabecalho_ItemPrincipal.Posicao; anything else to the centre).
 ''' </summary>
+<System.Windows.Markup.ContentProperty("Itens")>
 Public Class JaltaRioCabecalho
     Inherits ContentControl
 
@@ -87,6 +90,21 @@ Public Class JaltaRioCabecalho
         End RaiseEvent
     End Event
 
+    ''' <summary>Raised by Salvar_Click: the header's save action, handled by the screen.</summary>
+    Public Shared ReadOnly SalvarEvent As RoutedEvent = EventManager.RegisterRoutedEvent("Salvar", RoutingStrategy.Bubble, GetType(RoutedEventHandler), GetType(JaltaRioCabecalho))
+
+    Public Custom Event Salvar As RoutedEventHandler
+        AddHandler(value As RoutedEventHandler)
+            Me.AddHandler(SalvarEvent, value)
+        End AddHandler
+        RemoveHandler(value As RoutedEventHandler)
+            Me.RemoveHandler(SalvarEvent, value)
+        End RemoveHandler
+        RaiseEvent(sender As Object, e As RoutedEventArgs)
+            Me.RaiseEvent(e)
+        End RaiseEvent
+    End Event
+
     Public Event Depois_Fechar(sender As Object, e As RoutedEventArgs)
     Public Event Depois_Acoplar(sender As Object, e As RoutedEventArgs)
     Public Event Depois_Desacoplar(sender As Object, e As RoutedEventArgs)
@@ -101,6 +119,38 @@ Public Class JaltaRioCabecalho
     Private ReadOnly _B_Maximizar As Button = Criar_Botao("□", "Maximizar / restaurar")
     Private ReadOnly _B_Fechar As Button = Criar_Botao("X", "Fechar")
     Private ReadOnly _Moldura As New Border With {.MinHeight = 32}
+    Private ReadOnly _Itens As New System.Collections.ObjectModel.ObservableCollection(Of Object)
+    Private ReadOnly _Itens_Esquerda As New StackPanel With {.Orientation = Orientation.Horizontal}
+    Private ReadOnly _Itens_Centro As New StackPanel With {.Orientation = Orientation.Horizontal}
+    Private ReadOnly _Itens_Direita As New StackPanel With {.Orientation = Orientation.Horizontal}
+
+    ''' <summary>The elements written inside the header.</summary>
+    Public ReadOnly Property Itens As System.Collections.ObjectModel.ObservableCollection(Of Object)
+        Get
+            Return _Itens
+        End Get
+    End Property
+
+    Private Sub Itens_Alterados(sender As Object, e As System.Collections.Specialized.NotifyCollectionChangedEventArgs)
+        _Itens_Esquerda.Children.Clear()
+        _Itens_Centro.Children.Clear()
+        _Itens_Direita.Children.Clear()
+        For Each Item In _Itens
+            Dim Elemento = TryCast(Item, UIElement)
+            If Elemento Is Nothing Then Elemento = New ContentPresenter With {.Content = Item}
+            Dim Lado As String = ""
+            If TypeOf Item Is JaltaRioCabecalho_Item Then Lado = DirectCast(Item, JaltaRioCabecalho_Item).Alinhamento
+            If TypeOf Item Is JaltaRioCabecalho_ItemPrincipal Then Lado = DirectCast(Item, JaltaRioCabecalho_ItemPrincipal).Posicao
+            Select Case If(Lado, "").ToLowerInvariant()
+                Case "esquerda", "left"
+                    _Itens_Esquerda.Children.Add(Elemento)
+                Case "direita", "right"
+                    _Itens_Direita.Children.Add(Elemento)
+                Case Else
+                    _Itens_Centro.Children.Add(Elemento)
+            End Select
+        Next
+    End Sub
 
     Public Sub New()
         Dim Painel As New DockPanel With {.LastChildFill = True}
@@ -113,6 +163,7 @@ Public Class JaltaRioCabecalho
         Esquerda.Children.Add(Slot(Cabecalho_Esquerda_ConteudoProperty))
         Esquerda.Children.Add(Slot(LeftProperty))
         Esquerda.Children.Add(Slot(Extras_Cabecalho_EsquerdaProperty))
+        Esquerda.Children.Add(_Itens_Esquerda)
         DockPanel.SetDock(Esquerda, Dock.Left)
 
         Dim Direita As New StackPanel With {.Orientation = Orientation.Horizontal, .HorizontalAlignment = HorizontalAlignment.Right}
@@ -122,6 +173,7 @@ Public Class JaltaRioCabecalho
         Direita.Children.Add(Slot(Servico_NegocioProperty))
         Direita.Children.Add(Slot(B_1Property))
         Direita.Children.Add(Slot(BotoesProperty))
+        Direita.Children.Add(_Itens_Direita)
         Direita.Children.Add(_B_Acoplar)
         Direita.Children.Add(_B_Minimizar)
         Direita.Children.Add(_B_Maximizar)
@@ -134,6 +186,8 @@ Public Class JaltaRioCabecalho
         Dim Conteudo As New ContentPresenter With {.VerticalAlignment = VerticalAlignment.Center}
         Conteudo.SetBinding(ContentPresenter.ContentProperty, New Binding("Content") With {.Source = Me})
         Meio.Children.Add(Conteudo)
+        Meio.Children.Add(_Itens_Centro)
+        AddHandler _Itens.CollectionChanged, AddressOf Itens_Alterados
 
         Painel.Children.Add(Esquerda)
         Painel.Children.Add(Direita)
@@ -257,6 +311,18 @@ Public Class JaltaRioCabecalho
 #End Region
 
 #Region "Actions"
+
+    ''' <summary>Options of the header that callers pass along (e.g. to dialogs shown in the screen).</summary>
+    Public Enum Botoes_Controle_Tela
+        Nenhum = 0
+        Mostrar_Chanfro = 1
+    End Enum
+
+    ''' <summary>Runs the header's save action (Salvar) when Salvar_Enabled allows it.</summary>
+    Public Sub Salvar_Click()
+        If Not Salvar_Enabled Then Return
+        RaiseEvent Salvar(Me, New RoutedEventArgs(SalvarEvent, Me))
+    End Sub
 
     ''' <summary>Closes the screen: raises Antes_Fechar and, unless a handler cancels, closes it and raises Depois_Fechar.</summary>
     Public Sub Fechar()

@@ -39,7 +39,10 @@ Public Class JaltaRioPopup
         _Moldura.SetBinding(Border.PaddingProperty, New Binding("Padding") With {.Source = Me})
         _Moldura.SetBinding(Documents.TextElement.ForegroundProperty, New Binding("Foreground") With {.Source = Me, .TargetNullValue = Brushes.Black})
         Child = _Moldura
-        AddHandler _B_Fechar.Click, Sub() Fechar()
+        AddHandler _B_Fechar.Click, Sub(s, e)
+                                        RaiseEvent Fechar_Click(Me, e)
+                                        Fechar()
+                                    End Sub
         AddHandler _Moldura.PreviewKeyDown, Sub(s, e) If e.Key = Key.Escape Then Fechar() : e.Handled = True
         Atualizar_Titulo()
     End Sub
@@ -69,10 +72,8 @@ Public Class JaltaRioPopup
         IsOpen = False
     End Sub
 
-    ''' <summary>Handler for a close button inside the popup's own content.</summary>
-    Public Sub Fechar_Click(sender As Object, e As RoutedEventArgs)
-        Fechar()
-    End Sub
+    ''' <summary>Raised when the user closes the popup with its close button.</summary>
+    Public Event Fechar_Click(sender As Object, e As RoutedEventArgs)
 
     Protected Overrides Sub OnOpened(e As EventArgs)
         Situacao = JaltaRioPopup_Situacao.Aberto
@@ -99,12 +100,26 @@ Public Class JaltaRioPopup
         End If
     End Sub
 
+    Friend ReadOnly Property Texto_Do_Titulo As String
+        Get
+            Return _Texto_Titulo.Text
+        End Get
+    End Property
+
+    ''' <summary>Hides the popup's own title bar when its content brings one (CabecalhoPopup).</summary>
+    Friend Sub Ocultar_Barra_Titulo()
+        _Barra_Propria_Oculta = True
+        _Barra_Titulo.Visibility = Visibility.Collapsed
+    End Sub
+
+    Private _Barra_Propria_Oculta As Boolean
+
     Private Sub Atualizar_Titulo()
         Dim Texto = If(Titulo, If(Title, Texto_Titulo))
         If Not String.IsNullOrEmpty(Submitulo) Then Texto = If(String.IsNullOrEmpty(Texto), Submitulo, Texto & vbNewLine & Submitulo)
         _Texto_Titulo.Text = Texto
         _B_Fechar.Visibility = If(JaltaRioCustomWindow.GetExibirFechar(Me), Visibility.Visible, Visibility.Collapsed)
-        _Barra_Titulo.Visibility = If(String.IsNullOrEmpty(Texto) AndAlso _B_Fechar.Visibility <> Visibility.Visible, Visibility.Collapsed, Visibility.Visible)
+        _Barra_Titulo.Visibility = If(_Barra_Propria_Oculta OrElse String.IsNullOrEmpty(Texto) AndAlso _B_Fechar.Visibility <> Visibility.Visible, Visibility.Collapsed, Visibility.Visible)
     End Sub
 
 #Region "Properties"

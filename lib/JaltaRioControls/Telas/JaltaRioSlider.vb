@@ -173,6 +173,16 @@ Public Class JaltaRioSlider
 
 #Region "Properties"
 
+    ''' <summary>FontSize as one screen spells it in its XAML.</summary>
+    Public Shadows Property Fontsize As Double
+        Get
+            Return MyBase.FontSize
+        End Get
+        Set(value As Double)
+            MyBase.FontSize = value
+        End Set
+    End Property
+
     Public Shared ReadOnly HostProperty As DependencyProperty = DependencyProperty.Register("Host", GetType(Object), GetType(JaltaRioSlider))
     Public Property Host As Object
         Get

@@ -157,8 +157,11 @@ Public Class JaltaRioTela_Acoplavel
     Public Sub New()
         Focusable = False
         AddHandler Loaded, AddressOf Tela_Loaded
+        AddHandler Loaded, AddressOf Tela_Acoplavel_Loaded
+        AddHandler Unloaded, AddressOf Tela_Acoplavel_Unloaded
         AddHandler PreviewGotKeyboardFocus, AddressOf Tela_PreviewGotKeyboardFocus
         AddHandler Ativou, AddressOf Tela_Ativou
+        AddHandler Desativou, AddressOf Tela_Desativou
     End Sub
 
 #Region "Configuration"
@@ -342,6 +345,52 @@ Public Class JaltaRioTela_Acoplavel
 #End Region
 
 #Region "Loading and focus"
+
+    ''' <summary>The outer grid of the screen (named Tela_Raiz in its XAML, else its content), where overlays go.</summary>
+    Public ReadOnly Property Tela_Raiz As Grid
+        Get
+            Return If(TryCast(FindName("Tela_Raiz"), Grid), TryCast(Content, Grid))
+        End Get
+    End Property
+
+    ''' <summary>The grid with the screen's own content (named Tela_Em_Si, else the first grid inside Tela_Raiz).</summary>
+    Public ReadOnly Property Tela_Em_Si As Grid
+        Get
+            Dim Achado = TryCast(FindName("Tela_Em_Si"), Grid)
+            If Achado IsNot Nothing Then Return Achado
+            Dim Raiz = Tela_Raiz
+            If Raiz Is Nothing Then Return Nothing
+            Return If(Raiz.Children.OfType(Of Grid)().FirstOrDefault(), Raiz)
+        End Get
+    End Property
+
+    ''' <summary>Runs each time the screen is loaded; screens extend it.</summary>
+    Protected Overridable Sub Tela_Acoplavel_Loaded(sender As Object, e As RoutedEventArgs)
+        If Foco Is Nothing AndAlso _Ultimo_Foco Is Nothing Then MoveFocus(New TraversalRequest(FocusNavigationDirection.First))
+    End Sub
+
+    ''' <summary>Runs each time the screen is unloaded; screens extend it.</summary>
+    Protected Overridable Sub Tela_Acoplavel_Unloaded(sender As Object, e As RoutedEventArgs)
+        _Ultimo_Foco = Nothing
+    End Sub
+
+    ''' <summary>Runs when the user leaves the screen: remembers where the keyboard focus was.</summary>
+    Protected Overridable Sub Tela_Desativou(sender As Object, e As Object)
+        Dim Elemento = TryCast(Keyboard.FocusedElement, DependencyObject)
+        If Elemento IsNot Nothing AndAlso IsAncestorOf(Elemento) Then _Ultimo_Foco = DirectCast(Elemento, IInputElement)
+    End Sub
+
+    ''' <summary>Minimises the window that shows the screen.</summary>
+    Public Sub Minimizar()
+        Dim Janela = Janela_Responsavel
+        If Janela IsNot Nothing Then Janela.WindowState = WindowState.Minimized
+    End Sub
+
+    ''' <summary>Maximises the window that shows the screen, or restores it when maximised.</summary>
+    Public Sub Maximizar_Restaurar()
+        Dim Janela = Janela_Responsavel
+        If Janela IsNot Nothing Then Janela.WindowState = If(Janela.WindowState = WindowState.Maximized, WindowState.Normal, WindowState.Maximized)
+    End Sub
 
     Private Sub Tela_Loaded(sender As Object, e As RoutedEventArgs)
         If _Carregada Then Return
