@@ -1,5 +1,46 @@
+''' <summary>
+''' Botão das telas. Texto/Text viram o conteúdo quando o XAML não dá outro; Imagem e Tipo ficam para
+''' o estilo do botão mostrar.
+''' </summary>
 Public Class JaltaRioButton
     Inherits Button
+    Implements IJaltaRioControleBasico, IControle_Text_Align
+
+    Public Shared ReadOnly TextoProperty As DependencyProperty = DependencyProperty.Register("Texto", GetType(String), GetType(JaltaRioButton), New PropertyMetadata(Nothing, AddressOf Texto_Mudou))
+    Public Shared ReadOnly TextProperty As DependencyProperty = DependencyProperty.Register("Text", GetType(String), GetType(JaltaRioButton), New PropertyMetadata(Nothing, AddressOf Texto_Mudou))
+    Public Shared ReadOnly Tamanho_Imagem_TextblockProperty As DependencyProperty = DependencyProperty.RegisterAttached("Tamanho_Imagem_Textblock", GetType(Double), GetType(JaltaRioButton), New PropertyMetadata(Double.NaN))
+
+    ''' <summary>Texto do botão.</summary>
+    Public Property Texto As String
+        Get
+            Return CStr(GetValue(TextoProperty))
+        End Get
+        Set(value As String)
+            SetValue(TextoProperty, value)
+        End Set
+    End Property
+
+    Public Property Text As String
+        Get
+            Return CStr(GetValue(TextProperty))
+        End Get
+        Set(value As String)
+            SetValue(TextProperty, value)
+        End Set
+    End Property
+
+    Private Shared Sub Texto_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim Botao As JaltaRioButton = CType(d, JaltaRioButton)
+        If Botao.Content Is Nothing OrElse TypeOf Botao.Content Is String AndAlso CStr(Botao.Content) = CStr(e.OldValue) Then Botao.Content = e.NewValue
+    End Sub
+
+    ''' <summary>Tamanho da imagem que o modelo do botão põe ao lado do texto.</summary>
+    Public Shared Function GetTamanho_Imagem_Textblock(Elemento As DependencyObject) As Double
+        Return CDbl(Elemento.GetValue(Tamanho_Imagem_TextblockProperty))
+    End Function
+    Public Shared Sub SetTamanho_Imagem_Textblock(Elemento As DependencyObject, Valor As Double)
+        Elemento.SetValue(Tamanho_Imagem_TextblockProperty, Valor)
+    End Sub
 
     #Region "Propriedades das telas"
     ' Valores que as telas definem no XAML; os estilos e modelos do controle os leem.
@@ -141,26 +182,6 @@ Public Class JaltaRioButton
         End Get
         Set(value As Object)
             SetValue(IconeProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly TextProperty As DependencyProperty = DependencyProperty.Register("Text", GetType(String), GetType(JaltaRioButton))
-    Public Property Text As String
-        Get
-            Return CType(GetValue(TextProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(TextProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly TextoProperty As DependencyProperty = DependencyProperty.Register("Texto", GetType(String), GetType(JaltaRioButton))
-    Public Property Texto As String
-        Get
-            Return CType(GetValue(TextoProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(TextoProperty, value)
         End Set
     End Property
 

@@ -1,5 +1,128 @@
+''' <summary>
+''' Caixa de marcação das telas. Antes de marcar ou desmarcar avisa (Before_Checked/Before_UnChecked,
+''' que podem cancelar a mudança) e depois confirma (After_Checked/After_UnChecked); Valor_Salvar é o
+''' valor gravado no registro: Valor_Marcado quando marcada, Valor_Desmarcado quando não.
+''' </summary>
 Public Class JaltaRioCheckBox
     Inherits CheckBox
+    Implements IJaltaRioControleBasico, IControle_Text_Align
+
+    Private _Atualizando As Boolean
+
+    Public Event Before_Checked(sender As Object, e As Before_Check_UnCheckedEventArgs)
+    Public Event Before_UnChecked(sender As Object, e As Before_Check_UnCheckedEventArgs)
+    Public Event After_Checked(sender As Object, e As RoutedEventArgs)
+    Public Event After_UnChecked(sender As Object, e As RoutedEventArgs)
+
+    Public Shared ReadOnly Valor_SalvarProperty As DependencyProperty = DependencyProperty.Register("Valor_Salvar", GetType(Object), GetType(JaltaRioCheckBox), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Valor_Salvar_Mudou))
+    Public Shared ReadOnly Valor_MarcadoProperty As DependencyProperty = DependencyProperty.Register("Valor_Marcado", GetType(Object), GetType(JaltaRioCheckBox), New PropertyMetadata(True))
+    Public Shared ReadOnly Valor_DesmarcadoProperty As DependencyProperty = DependencyProperty.Register("Valor_Desmarcado", GetType(Object), GetType(JaltaRioCheckBox), New PropertyMetadata(False))
+    Public Shared ReadOnly TextProperty As DependencyProperty = DependencyProperty.Register("Text", GetType(String), GetType(JaltaRioCheckBox), New PropertyMetadata(Nothing, AddressOf Texto_Mudou))
+    Public Shared ReadOnly TituloProperty As DependencyProperty = DependencyProperty.Register("Titulo", GetType(String), GetType(JaltaRioCheckBox), New PropertyMetadata(Nothing, AddressOf Texto_Mudou))
+
+    ''' <summary>Valor que o registro grava para esta caixa.</summary>
+    Public Property Valor_Salvar As Object
+        Get
+            Return GetValue(Valor_SalvarProperty)
+        End Get
+        Set(value As Object)
+            SetValue(Valor_SalvarProperty, value)
+        End Set
+    End Property
+
+    Public Property Valor_Marcado As Object
+        Get
+            Return GetValue(Valor_MarcadoProperty)
+        End Get
+        Set(value As Object)
+            SetValue(Valor_MarcadoProperty, value)
+        End Set
+    End Property
+
+    Public Property Valor_Desmarcado As Object
+        Get
+            Return GetValue(Valor_DesmarcadoProperty)
+        End Get
+        Set(value As Object)
+            SetValue(Valor_DesmarcadoProperty, value)
+        End Set
+    End Property
+
+    ''' <summary>Texto da caixa (vira o conteúdo quando não há outro).</summary>
+    Public Property Text As String
+        Get
+            Return CStr(GetValue(TextProperty))
+        End Get
+        Set(value As String)
+            SetValue(TextProperty, value)
+        End Set
+    End Property
+
+    Public Property Titulo As String
+        Get
+            Return CStr(GetValue(TituloProperty))
+        End Get
+        Set(value As String)
+            SetValue(TituloProperty, value)
+        End Set
+    End Property
+
+    Private Shared Sub Texto_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim Caixa As JaltaRioCheckBox = CType(d, JaltaRioCheckBox)
+        If Caixa.Content Is Nothing OrElse TypeOf Caixa.Content Is String AndAlso CStr(Caixa.Content) = CStr(e.OldValue) Then Caixa.Content = e.NewValue
+    End Sub
+
+    Private Shared Sub Valor_Salvar_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim Caixa As JaltaRioCheckBox = CType(d, JaltaRioCheckBox)
+        If Caixa._Atualizando Then Return
+        Caixa._Atualizando = True
+        Try
+            Caixa.IsChecked = Mesmo_Valor(e.NewValue, Caixa.Valor_Marcado)
+        Finally
+            Caixa._Atualizando = False
+        End Try
+    End Sub
+
+    ''' <summary>Compara valores de tipos diferentes pelo texto ("1" = 1, "True" = True).</summary>
+    Friend Shared Function Mesmo_Valor(a As Object, b As Object) As Boolean
+        If a Is Nothing OrElse b Is Nothing Then Return a Is b
+        Return String.Equals(Convert.ToString(a, Globalization.CultureInfo.InvariantCulture), Convert.ToString(b, Globalization.CultureInfo.InvariantCulture), StringComparison.OrdinalIgnoreCase)
+    End Function
+
+    Protected Overrides Sub OnToggle()
+        Dim Vai_Marcar As Boolean = Not (IsChecked = True)
+        Dim Args As New Before_Check_UnCheckedEventArgs()
+        If Vai_Marcar Then
+            RaiseEvent Before_Checked(Me, Args)
+        Else
+            RaiseEvent Before_UnChecked(Me, Args)
+        End If
+        If Args.Cancelar Then Return
+        MyBase.OnToggle()
+    End Sub
+
+    Protected Overrides Sub OnChecked(e As RoutedEventArgs)
+        MyBase.OnChecked(e)
+        Guardar_Valor()
+        RaiseEvent After_Checked(Me, e)
+    End Sub
+
+    Protected Overrides Sub OnUnchecked(e As RoutedEventArgs)
+        MyBase.OnUnchecked(e)
+        Guardar_Valor()
+        RaiseEvent After_UnChecked(Me, e)
+    End Sub
+
+    Private Sub Guardar_Valor()
+        If _Atualizando Then Return
+        If BindingOperations.GetBindingExpression(Me, Valor_SalvarProperty) Is Nothing AndAlso Valor_Salvar Is Nothing Then Return
+        _Atualizando = True
+        Try
+            Valor_Salvar = If(IsChecked = True, Valor_Marcado, Valor_Desmarcado)
+        Finally
+            _Atualizando = False
+        End Try
+    End Sub
 
     #Region "Propriedades das telas"
     ' Valores que as telas definem no XAML; os estilos e modelos do controle os leem.
@@ -104,26 +227,6 @@ Public Class JaltaRioCheckBox
         End Set
     End Property
 
-    Public Shared ReadOnly TituloProperty As DependencyProperty = DependencyProperty.Register("Titulo", GetType(String), GetType(JaltaRioCheckBox))
-    Public Property Titulo As String
-        Get
-            Return CType(GetValue(TituloProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(TituloProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Valor_SalvarProperty As DependencyProperty = DependencyProperty.Register("Valor_Salvar", GetType(Object), GetType(JaltaRioCheckBox))
-    Public Property Valor_Salvar As Object
-        Get
-            Return CType(GetValue(Valor_SalvarProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(Valor_SalvarProperty, value)
-        End Set
-    End Property
-
     Public Shared ReadOnly StyleCheckBoxProperty As DependencyProperty = DependencyProperty.Register("StyleCheckBox", GetType(Object), GetType(JaltaRioCheckBox))
     Public Property StyleCheckBox As Object
         Get
@@ -181,16 +284,6 @@ Public Class JaltaRioCheckBox
         End Get
         Set(value As String)
             SetValue(TextoProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly TextProperty As DependencyProperty = DependencyProperty.Register("Text", GetType(String), GetType(JaltaRioCheckBox))
-    Public Property Text As String
-        Get
-            Return CType(GetValue(TextProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(TextProperty, value)
         End Set
     End Property
 
@@ -561,26 +654,6 @@ Public Class JaltaRioCheckBox
         End Get
         Set(value As String)
             SetValue(TextBloqueadoProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Valor_MarcadoProperty As DependencyProperty = DependencyProperty.Register("Valor_Marcado", GetType(Integer), GetType(JaltaRioCheckBox))
-    Public Property Valor_Marcado As Integer
-        Get
-            Return CType(GetValue(Valor_MarcadoProperty), Integer)
-        End Get
-        Set(value As Integer)
-            SetValue(Valor_MarcadoProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Valor_DesmarcadoProperty As DependencyProperty = DependencyProperty.Register("Valor_Desmarcado", GetType(Integer), GetType(JaltaRioCheckBox))
-    Public Property Valor_Desmarcado As Integer
-        Get
-            Return CType(GetValue(Valor_DesmarcadoProperty), Integer)
-        End Get
-        Set(value As Integer)
-            SetValue(Valor_DesmarcadoProperty, value)
         End Set
     End Property
 

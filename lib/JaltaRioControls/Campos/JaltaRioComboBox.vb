@@ -1,5 +1,148 @@
+''' <summary>
+''' Lista de escolha das telas. Mostra no próprio campo a mensagem de erro ou de atenção e avisa a
+''' escolha obrigatória em branco; Tipo_Enum lista um enumerador (Value é o membro escolhido); Valor é
+''' o valor escolhido (SelectedValue); um Conjunto_Item_Combo no XAML entra com os itens dele.
+''' </summary>
 Public Class JaltaRioComboBox
     Inherits ComboBox
+    Implements IJaltaRioControleBasico, IControle_Text_Align, ICampoMensagemErro
+
+    Public Shared ReadOnly Mensagem_ErroProperty As DependencyProperty = DependencyProperty.Register("Mensagem_Erro", GetType(String), GetType(JaltaRioComboBox), New PropertyMetadata("", AddressOf Mensagem_Mudou))
+    Public Shared ReadOnly Mensagem_AtencaoProperty As DependencyProperty = DependencyProperty.Register("Mensagem_Atencao", GetType(String), GetType(JaltaRioComboBox), New PropertyMetadata("", AddressOf Mensagem_Mudou))
+    Public Shared ReadOnly TituloProperty As DependencyProperty = DependencyProperty.Register("Titulo", GetType(String), GetType(JaltaRioComboBox), New PropertyMetadata(""))
+    Public Shared ReadOnly Campo_ObrigatorioProperty As DependencyProperty = DependencyProperty.Register("Campo_Obrigatorio", GetType(Boolean), GetType(JaltaRioComboBox), New PropertyMetadata(False))
+    Public Shared ReadOnly RequeridoProperty As DependencyProperty = DependencyProperty.Register("Requerido", GetType(Boolean), GetType(JaltaRioComboBox), New PropertyMetadata(False))
+    Public Shared ReadOnly Tipo_EnumProperty As DependencyProperty = DependencyProperty.Register("Tipo_Enum", GetType(Type), GetType(JaltaRioComboBox), New PropertyMetadata(Nothing, AddressOf Tipo_Enum_Mudou))
+    Public Shared ReadOnly ValorProperty As DependencyProperty = DependencyProperty.Register("Valor", GetType(Object), GetType(JaltaRioComboBox), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Valor_Mudou))
+
+    Public Property Mensagem_Erro As String Implements ICampoMensagemErro.Mensagem_Erro
+        Get
+            Return CStr(GetValue(Mensagem_ErroProperty))
+        End Get
+        Set(value As String)
+            SetValue(Mensagem_ErroProperty, If(value, ""))
+        End Set
+    End Property
+
+    Public Property Mensagem_Atencao As String
+        Get
+            Return CStr(GetValue(Mensagem_AtencaoProperty))
+        End Get
+        Set(value As String)
+            SetValue(Mensagem_AtencaoProperty, If(value, ""))
+        End Set
+    End Property
+
+    Public Property Titulo As String
+        Get
+            Return CStr(GetValue(TituloProperty))
+        End Get
+        Set(value As String)
+            SetValue(TituloProperty, value)
+        End Set
+    End Property
+
+    Public Property Campo_Obrigatorio As Boolean
+        Get
+            Return CBool(GetValue(Campo_ObrigatorioProperty))
+        End Get
+        Set(value As Boolean)
+            SetValue(Campo_ObrigatorioProperty, value)
+        End Set
+    End Property
+
+    Public Property Requerido As Boolean
+        Get
+            Return CBool(GetValue(RequeridoProperty))
+        End Get
+        Set(value As Boolean)
+            SetValue(RequeridoProperty, value)
+        End Set
+    End Property
+
+    ''' <summary>Enumerador cujos membros a lista mostra (pelo nome de cada um).</summary>
+    Public Property Tipo_Enum As Type
+        Get
+            Return CType(GetValue(Tipo_EnumProperty), Type)
+        End Get
+        Set(value As Type)
+            SetValue(Tipo_EnumProperty, value)
+        End Set
+    End Property
+
+    ''' <summary>Valor escolhido (o SelectedValue da lista).</summary>
+    Public Property Valor As Object
+        Get
+            Return GetValue(ValorProperty)
+        End Get
+        Set(value As Object)
+            SetValue(ValorProperty, value)
+        End Set
+    End Property
+
+    ''' <summary>O valor escolhido: o membro do enumerador de Tipo_Enum, ou o SelectedValue.</summary>
+    Public ReadOnly Property Value As Object
+        Get
+            Return SelectedValue
+        End Get
+    End Property
+
+    Private Shared Sub Mensagem_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim Lista As JaltaRioComboBox = CType(d, JaltaRioComboBox)
+        Exibicao_Mensagens.Atualizar(Lista, Lista.Mensagem_Erro, Lista.Mensagem_Atencao)
+    End Sub
+
+    Private Shared Sub Tipo_Enum_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim Lista As JaltaRioComboBox = CType(d, JaltaRioComboBox)
+        Dim Tipo As Type = CType(e.NewValue, Type)
+        If Tipo Is Nothing OrElse Not Tipo.IsEnum Then Return
+        Lista.DisplayMemberPath = "Nome"
+        Lista.SelectedValuePath = "Valor"
+        Lista.ItemsSource = JaltaRio_Funcoes.Ex_Enumeradores.Listar(Of Object)(Tipo)
+    End Sub
+
+    Private Shared Sub Valor_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim Lista As JaltaRioComboBox = CType(d, JaltaRioComboBox)
+        If Not Equals(Lista.SelectedValue, e.NewValue) Then Lista.SelectedValue = e.NewValue
+    End Sub
+
+    Protected Overrides Sub OnSelectionChanged(e As SelectionChangedEventArgs)
+        MyBase.OnSelectionChanged(e)
+        If Not Equals(Valor, SelectedValue) Then SetCurrentValue(ValorProperty, SelectedValue)
+        If SelectedItem IsNot Nothing AndAlso Mensagem_Erro <> "" Then Mensagem_Erro = ""
+    End Sub
+
+    Protected Overrides Sub OnItemsChanged(e As Specialized.NotifyCollectionChangedEventArgs)
+        MyBase.OnItemsChanged(e)
+        If e.NewItems Is Nothing OrElse ItemsSource IsNot Nothing Then Return
+        For Each Item As Object In e.NewItems
+            Dim Conjunto As Conjunto_Item_Combo = TryCast(Item, Conjunto_Item_Combo)
+            If Conjunto IsNot Nothing Then
+                Dim Posicao As Integer = Items.IndexOf(Conjunto)
+                Dispatcher.BeginInvoke(Sub() Expandir(Conjunto, Posicao))
+            End If
+        Next
+    End Sub
+
+    Private Sub Expandir(Conjunto As Conjunto_Item_Combo, Posicao As Integer)
+        If Not Items.Contains(Conjunto) Then Return
+        Dim Indice As Integer = SelectedIndex
+        Items.Remove(Conjunto)
+        For Each Item As Item_Combo In Conjunto.ToList()
+            Conjunto.Remove(Item)
+            Items.Insert(Posicao, Item)
+            Posicao += 1
+        Next
+        If Indice >= 0 AndAlso Indice < Items.Count Then SelectedIndex = Indice
+    End Sub
+
+    Protected Overrides Sub OnLostKeyboardFocus(e As KeyboardFocusChangedEventArgs)
+        MyBase.OnLostKeyboardFocus(e)
+        If IsKeyboardFocusWithin OrElse IsDropDownOpen Then Return
+        If (Campo_Obrigatorio OrElse Requerido) AndAlso SelectedItem Is Nothing AndAlso String.IsNullOrWhiteSpace(Text) AndAlso Mensagem_Erro = "" Then
+            Mensagem_Erro = Regras_Validacao.Mensagem_Campo_Obrigatorio(Titulo)
+        End If
+    End Sub
 
     #Region "Propriedades das telas"
     ' Valores que as telas definem no XAML; os estilos e modelos do controle os leem.
@@ -64,16 +207,6 @@ Public Class JaltaRioComboBox
         End Set
     End Property
 
-    Public Shared ReadOnly Mensagem_ErroProperty As DependencyProperty = DependencyProperty.Register("Mensagem_Erro", GetType(String), GetType(JaltaRioComboBox))
-    Public Property Mensagem_Erro As String
-        Get
-            Return CType(GetValue(Mensagem_ErroProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(Mensagem_ErroProperty, value)
-        End Set
-    End Property
-
     Public Shared ReadOnly Selected_ValueProperty As DependencyProperty = DependencyProperty.Register("Selected_Value", GetType(Object), GetType(JaltaRioComboBox))
     Public Property Selected_Value As Object
         Get
@@ -91,16 +224,6 @@ Public Class JaltaRioComboBox
         End Get
         Set(value As Boolean)
             SetValue(MostraBotaoDeExcluirProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly TituloProperty As DependencyProperty = DependencyProperty.Register("Titulo", GetType(String), GetType(JaltaRioComboBox))
-    Public Property Titulo As String
-        Get
-            Return CType(GetValue(TituloProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(TituloProperty, value)
         End Set
     End Property
 
@@ -241,16 +364,6 @@ Public Class JaltaRioComboBox
         End Get
         Set(value As Boolean)
             SetValue(NaoSelecionar_ObrigatorioProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly ValorProperty As DependencyProperty = DependencyProperty.Register("Valor", GetType(Object), GetType(JaltaRioComboBox))
-    Public Property Valor As Object
-        Get
-            Return CType(GetValue(ValorProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(ValorProperty, value)
         End Set
     End Property
 
@@ -594,16 +707,6 @@ Public Class JaltaRioComboBox
         End Set
     End Property
 
-    Public Shared ReadOnly Campo_ObrigatorioProperty As DependencyProperty = DependencyProperty.Register("Campo_Obrigatorio", GetType(Boolean), GetType(JaltaRioComboBox))
-    Public Property Campo_Obrigatorio As Boolean
-        Get
-            Return CType(GetValue(Campo_ObrigatorioProperty), Boolean)
-        End Get
-        Set(value As Boolean)
-            SetValue(Campo_ObrigatorioProperty, value)
-        End Set
-    End Property
-
     Public Shared ReadOnly Detalhes_Ordem_ServicoProperty As DependencyProperty = DependencyProperty.Register("Detalhes_Ordem_Servico", GetType(String), GetType(JaltaRioComboBox))
     Public Property Detalhes_Ordem_Servico As String
         Get
@@ -701,16 +804,6 @@ Public Class JaltaRioComboBox
         End Get
         Set(value As Boolean)
             SetValue(Habilita_Proximo_Combo_EnterProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Tipo_EnumProperty As DependencyProperty = DependencyProperty.Register("Tipo_Enum", GetType(Object), GetType(JaltaRioComboBox))
-    Public Property Tipo_Enum As Object
-        Get
-            Return CType(GetValue(Tipo_EnumProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(Tipo_EnumProperty, value)
         End Set
     End Property
 

@@ -1,38 +1,171 @@
+Imports System.Windows.Controls.Primitives
+
+''' <summary>
+''' Campo de data: aceita a data digitada (com dia, mês ou ano completados pela data de hoje) ou
+''' escolhida no calendário (Alt+seta para baixo, F4 ou o botão do modelo), guarda-a em
+''' Data_Selecionada/SelectedDate e a mostra no formato dd/MM/yyyy; avisa a data inválida.
+''' </summary>
 Public Class JaltaRioDatePicker
-    Inherits DatePicker
+    Inherits JaltaRioTextBox
+
+    Private _Atualizando As Boolean
+    Private WithEvents _Calendario As New Calendar
+    Private ReadOnly _Popup As New Popup With {.StaysOpen = False, .Placement = PlacementMode.Bottom}
+    Private _Botao As ButtonBase
+
+    Public Sub New()
+        _Popup.Child = _Calendario
+        _Popup.PlacementTarget = Me
+        MaxLength = 10
+    End Sub
+
+    Public Shared ReadOnly Data_Selecionada_ChangedEvent As RoutedEvent = EventManager.RegisterRoutedEvent("Data_Selecionada_Changed", RoutingStrategy.Bubble, GetType(RoutedEventHandler), GetType(JaltaRioDatePicker))
+
+    ''' <summary>A data do campo mudou.</summary>
+    Public Custom Event Data_Selecionada_Changed As RoutedEventHandler
+        AddHandler(value As RoutedEventHandler)
+            [AddHandler](Data_Selecionada_ChangedEvent, value)
+        End AddHandler
+        RemoveHandler(value As RoutedEventHandler)
+            [RemoveHandler](Data_Selecionada_ChangedEvent, value)
+        End RemoveHandler
+        RaiseEvent(sender As Object, e As RoutedEventArgs)
+            Me.RaiseEvent(e)
+        End RaiseEvent
+    End Event
+
+    Public Shared ReadOnly Data_SelecionadaProperty As DependencyProperty = DependencyProperty.Register("Data_Selecionada", GetType(Date?), GetType(JaltaRioDatePicker), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Data_Mudou))
+    Public Shared ReadOnly SelectedDateProperty As DependencyProperty = DependencyProperty.Register("SelectedDate", GetType(Date?), GetType(JaltaRioDatePicker), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Data_Mudou))
+    Public Shared ReadOnly SelectedDateFormatProperty As DependencyProperty = DependencyProperty.Register("SelectedDateFormat", GetType(DatePickerFormat), GetType(JaltaRioDatePicker), New PropertyMetadata(DatePickerFormat.Short, AddressOf Formato_Mudou))
+
+    ''' <summary>Data do campo (Nothing quando em branco).</summary>
+    Public Property Data_Selecionada As Date?
+        Get
+            Return CType(GetValue(Data_SelecionadaProperty), Date?)
+        End Get
+        Set(value As Date?)
+            SetValue(Data_SelecionadaProperty, value)
+        End Set
+    End Property
+
+    ''' <summary>A mesma data, com o nome do DatePicker do WPF.</summary>
+    Public Property SelectedDate As Date?
+        Get
+            Return CType(GetValue(SelectedDateProperty), Date?)
+        End Get
+        Set(value As Date?)
+            SetValue(SelectedDateProperty, value)
+        End Set
+    End Property
+
+    Public Property SelectedDateFormat As DatePickerFormat
+        Get
+            Return CType(GetValue(SelectedDateFormatProperty), DatePickerFormat)
+        End Get
+        Set(value As DatePickerFormat)
+            SetValue(SelectedDateFormatProperty, value)
+        End Set
+    End Property
+
+    Private Shared Sub Data_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim Campo As JaltaRioDatePicker = CType(d, JaltaRioDatePicker)
+        Dim Nova As Date? = CType(e.NewValue, Date?)
+        Dim Outra As DependencyProperty = If(e.Property Is Data_SelecionadaProperty, SelectedDateProperty, Data_SelecionadaProperty)
+        If Not Nullable.Equals(CType(Campo.GetValue(Outra), Date?), Nova) Then
+            Campo.SetCurrentValue(Outra, Nova)
+            Return
+        End If
+        If Not Campo._Atualizando Then Campo.Mostrar_Data()
+        Campo.RaiseEvent(New RoutedEventArgs(Data_Selecionada_ChangedEvent, Campo))
+    End Sub
+
+    Private Shared Sub Formato_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        CType(d, JaltaRioDatePicker).Mostrar_Data()
+    End Sub
+
+    Private Sub Mostrar_Data()
+        _Atualizando = True
+        Try
+            Text = Regras_Data.Formatar(Data_Selecionada, SelectedDateFormat = DatePickerFormat.Long)
+        Finally
+            _Atualizando = False
+        End Try
+    End Sub
+
+    ''' <summary>Lê a data digitada no campo e a grava em Data_Selecionada; texto inválido mostra a mensagem.</summary>
+    Public Sub Atualiza_Data()
+        Dim Lida As Date? = Regras_Data.Converter(Text, Date.Today)
+        If Not Lida.HasValue AndAlso Not String.IsNullOrWhiteSpace(Text) Then
+            Mensagem_Erro = "Data inválida."
+            Return
+        End If
+        _Atualizando = True
+        Try
+            Data_Selecionada = Lida
+        Finally
+            _Atualizando = False
+        End Try
+        Mostrar_Data()
+    End Sub
+
+    ''' <summary>A data do campo, lida do que está digitado.</summary>
+    Public Function ObterValorData() As Date?
+        Atualiza_Data()
+        Return Data_Selecionada
+    End Function
+
+    ''' <summary>Abre o calendário do campo na data dele.</summary>
+    Public Sub Abrir_Calendario()
+        If IsReadOnly OrElse Not IsEnabled Then Return
+        _Calendario.SelectedDate = Data_Selecionada
+        _Calendario.DisplayDate = If(Data_Selecionada, Date.Today)
+        _Popup.IsOpen = True
+        _Calendario.Focus()
+    End Sub
+
+    Private Sub _Calendario_SelectedDatesChanged(sender As Object, e As SelectionChangedEventArgs) Handles _Calendario.SelectedDatesChanged
+        If Not _Popup.IsOpen Then Return
+        Data_Selecionada = _Calendario.SelectedDate
+        _Popup.IsOpen = False
+        Focus()
+    End Sub
+
+    Public Overrides Sub OnApplyTemplate()
+        MyBase.OnApplyTemplate()
+        If _Botao IsNot Nothing Then RemoveHandler _Botao.Click, AddressOf Botao_Click
+        _Botao = TryCast(GetTemplateChild("PART_Botao_Calendario"), ButtonBase)
+        If _Botao IsNot Nothing Then AddHandler _Botao.Click, AddressOf Botao_Click
+    End Sub
+
+    Private Sub Botao_Click(sender As Object, e As RoutedEventArgs)
+        Abrir_Calendario()
+    End Sub
+
+    Protected Overrides Sub OnPreviewKeyDown(e As KeyEventArgs)
+        If e.Key = Key.F4 OrElse (e.SystemKey = Key.Down AndAlso Keyboard.Modifiers = ModifierKeys.Alt) Then
+            e.Handled = True
+            Abrir_Calendario()
+            Return
+        End If
+        MyBase.OnPreviewKeyDown(e)
+    End Sub
+
+    Protected Overrides Sub OnPreviewTextInput(e As TextCompositionEventArgs)
+        If Not String.IsNullOrEmpty(e.Text) AndAlso Not e.Text.All(Function(c) Char.IsDigit(c) OrElse c = "/"c) Then
+            e.Handled = True
+            Return
+        End If
+        MyBase.OnPreviewTextInput(e)
+    End Sub
+
+    Protected Overrides Sub OnLostKeyboardFocus(e As KeyboardFocusChangedEventArgs)
+        MyBase.OnLostKeyboardFocus(e)
+        If IsKeyboardFocusWithin OrElse _Popup.IsKeyboardFocusWithin Then Return
+        Atualiza_Data()
+    End Sub
 
     #Region "Propriedades das telas"
     ' Valores que as telas definem no XAML; os estilos e modelos do controle os leem.
-
-    Public Shared ReadOnly Permitir_Busca_AutomaticaProperty As DependencyProperty = DependencyProperty.Register("Permitir_Busca_Automatica", GetType(Boolean), GetType(JaltaRioDatePicker))
-    Public Property Permitir_Busca_Automatica As Boolean
-        Get
-            Return CType(GetValue(Permitir_Busca_AutomaticaProperty), Boolean)
-        End Get
-        Set(value As Boolean)
-            SetValue(Permitir_Busca_AutomaticaProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Orientacao_Mensagem_De_AjudaProperty As DependencyProperty = DependencyProperty.Register("Orientacao_Mensagem_De_Ajuda", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Orientacao_Mensagem_De_Ajuda As String
-        Get
-            Return CType(GetValue(Orientacao_Mensagem_De_AjudaProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(Orientacao_Mensagem_De_AjudaProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly TituloProperty As DependencyProperty = DependencyProperty.Register("Titulo", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Titulo As String
-        Get
-            Return CType(GetValue(TituloProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(TituloProperty, value)
-        End Set
-    End Property
 
     Public Shared ReadOnly Data_Init_DateProperty As DependencyProperty = DependencyProperty.Register("Data_Init_Date", GetType(Object), GetType(JaltaRioDatePicker))
     Public Property Data_Init_Date As Object
@@ -51,26 +184,6 @@ Public Class JaltaRioDatePicker
         End Get
         Set(value As Object)
             SetValue(Data_Final_DateProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Data_SelecionadaProperty As DependencyProperty = DependencyProperty.Register("Data_Selecionada", GetType(Object), GetType(JaltaRioDatePicker))
-    Public Property Data_Selecionada As Object
-        Get
-            Return CType(GetValue(Data_SelecionadaProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(Data_SelecionadaProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Mascara_EntradaProperty As DependencyProperty = DependencyProperty.Register("Mascara_Entrada", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Mascara_Entrada As String
-        Get
-            Return CType(GetValue(Mascara_EntradaProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(Mascara_EntradaProperty, value)
         End Set
     End Property
 
@@ -94,26 +207,6 @@ Public Class JaltaRioDatePicker
         End Set
     End Property
 
-    Public Shared ReadOnly Alinhamento_VerticalProperty As DependencyProperty = DependencyProperty.Register("Alinhamento_Vertical", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Alinhamento_Vertical As String
-        Get
-            Return CType(GetValue(Alinhamento_VerticalProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(Alinhamento_VerticalProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly MaskProperty As DependencyProperty = DependencyProperty.Register("Mask", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Mask As String
-        Get
-            Return CType(GetValue(MaskProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(MaskProperty, value)
-        End Set
-    End Property
-
     Public Shared ReadOnly DataSelecionadaPropertyProperty As DependencyProperty = DependencyProperty.Register("DataSelecionadaProperty", GetType(Object), GetType(JaltaRioDatePicker))
     Public Property DataSelecionadaProperty As Object
         Get
@@ -134,53 +227,13 @@ Public Class JaltaRioDatePicker
         End Set
     End Property
 
-    Public Shared ReadOnly TipoProperty As DependencyProperty = DependencyProperty.Register("Tipo", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Tipo As String
+    Public Shared ReadOnly IsTodayHighlightedProperty As DependencyProperty = DependencyProperty.Register("IsTodayHighlighted", GetType(Boolean), GetType(JaltaRioDatePicker))
+    Public Property IsTodayHighlighted As Boolean
         Get
-            Return CType(GetValue(TipoProperty), String)
+            Return CType(GetValue(IsTodayHighlightedProperty), Boolean)
         End Get
-        Set(value As String)
-            SetValue(TipoProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly CabecalhoProperty As DependencyProperty = DependencyProperty.Register("Cabecalho", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Cabecalho As String
-        Get
-            Return CType(GetValue(CabecalhoProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(CabecalhoProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly FonteTamMenorProperty As DependencyProperty = DependencyProperty.Register("FonteTamMenor", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property FonteTamMenor As String
-        Get
-            Return CType(GetValue(FonteTamMenorProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(FonteTamMenorProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly CorTituloProperty As DependencyProperty = DependencyProperty.Register("CorTitulo", GetType(Object), GetType(JaltaRioDatePicker))
-    Public Property CorTitulo As Object
-        Get
-            Return CType(GetValue(CorTituloProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(CorTituloProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly CaptionProperty As DependencyProperty = DependencyProperty.Register("Caption", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Caption As String
-        Get
-            Return CType(GetValue(CaptionProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(CaptionProperty, value)
+        Set(value As Boolean)
+            SetValue(IsTodayHighlightedProperty, value)
         End Set
     End Property
 
@@ -191,36 +244,6 @@ Public Class JaltaRioDatePicker
         End Get
         Set(value As String)
             SetValue(Data_TipoProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly ValorProperty As DependencyProperty = DependencyProperty.Register("Valor", GetType(Object), GetType(JaltaRioDatePicker))
-    Public Property Valor As Object
-        Get
-            Return CType(GetValue(ValorProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(ValorProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Somente_LeituraProperty As DependencyProperty = DependencyProperty.Register("Somente_Leitura", GetType(Boolean), GetType(JaltaRioDatePicker))
-    Public Property Somente_Leitura As Boolean
-        Get
-            Return CType(GetValue(Somente_LeituraProperty), Boolean)
-        End Get
-        Set(value As Boolean)
-            SetValue(Somente_LeituraProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Texto_Marca_DaguaProperty As DependencyProperty = DependencyProperty.Register("Texto_Marca_Dagua", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Texto_Marca_Dagua As String
-        Get
-            Return CType(GetValue(Texto_Marca_DaguaProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(Texto_Marca_DaguaProperty, value)
         End Set
     End Property
 
@@ -304,36 +327,6 @@ Public Class JaltaRioDatePicker
         End Set
     End Property
 
-    Public Shared ReadOnly CategoriaProperty As DependencyProperty = DependencyProperty.Register("Categoria", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Categoria As String
-        Get
-            Return CType(GetValue(CategoriaProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(CategoriaProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly ST_TituloProperty As DependencyProperty = DependencyProperty.Register("ST_Titulo", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property ST_Titulo As String
-        Get
-            Return CType(GetValue(ST_TituloProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(ST_TituloProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly MascaraProperty As DependencyProperty = DependencyProperty.Register("Mascara", GetType(Object), GetType(JaltaRioDatePicker))
-    Public Property Mascara As Object
-        Get
-            Return CType(GetValue(MascaraProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(MascaraProperty, value)
-        End Set
-    End Property
-
     Public Shared ReadOnly Comprimento_Maximo_CampoProperty As DependencyProperty = DependencyProperty.Register("Comprimento_Maximo_Campo", GetType(Integer), GetType(JaltaRioDatePicker))
     Public Property Comprimento_Maximo_Campo As Integer
         Get
@@ -351,16 +344,6 @@ Public Class JaltaRioDatePicker
         End Get
         Set(value As String)
             SetValue(DateSortProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly TamanhoProperty As DependencyProperty = DependencyProperty.Register("Tamanho", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Tamanho As String
-        Get
-            Return CType(GetValue(TamanhoProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(TamanhoProperty, value)
         End Set
     End Property
 
@@ -384,36 +367,6 @@ Public Class JaltaRioDatePicker
         End Set
     End Property
 
-    Public Shared ReadOnly Campo_ObrigatorioProperty As DependencyProperty = DependencyProperty.Register("Campo_Obrigatorio", GetType(Boolean), GetType(JaltaRioDatePicker))
-    Public Property Campo_Obrigatorio As Boolean
-        Get
-            Return CType(GetValue(Campo_ObrigatorioProperty), Boolean)
-        End Get
-        Set(value As Boolean)
-            SetValue(Campo_ObrigatorioProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Alerta_IconeProperty As DependencyProperty = DependencyProperty.Register("Alerta_Icone", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Alerta_Icone As String
-        Get
-            Return CType(GetValue(Alerta_IconeProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(Alerta_IconeProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly IsTextoPequenoGeralProperty As DependencyProperty = DependencyProperty.Register("IsTextoPequenoGeral", GetType(Boolean), GetType(JaltaRioDatePicker))
-    Public Property IsTextoPequenoGeral As Boolean
-        Get
-            Return CType(GetValue(IsTextoPequenoGeralProperty), Boolean)
-        End Get
-        Set(value As Boolean)
-            SetValue(IsTextoPequenoGeralProperty, value)
-        End Set
-    End Property
-
     Public Shared ReadOnly DateBindingProperty As DependencyProperty = DependencyProperty.Register("DateBinding", GetType(Object), GetType(JaltaRioDatePicker))
     Public Property DateBinding As Object
         Get
@@ -431,36 +384,6 @@ Public Class JaltaRioDatePicker
         End Get
         Set(value As String)
             SetValue(Value_MinimoProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Botao_LupaProperty As DependencyProperty = DependencyProperty.Register("Botao_Lupa", GetType(Boolean), GetType(JaltaRioDatePicker))
-    Public Property Botao_Lupa As Boolean
-        Get
-            Return CType(GetValue(Botao_LupaProperty), Boolean)
-        End Get
-        Set(value As Boolean)
-            SetValue(Botao_LupaProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Nome_CampoProperty As DependencyProperty = DependencyProperty.Register("Nome_Campo", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Nome_Campo As String
-        Get
-            Return CType(GetValue(Nome_CampoProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(Nome_CampoProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Texto_Auto_CompleteProperty As DependencyProperty = DependencyProperty.Register("Texto_Auto_Complete", GetType(Object), GetType(JaltaRioDatePicker))
-    Public Property Texto_Auto_Complete As Object
-        Get
-            Return CType(GetValue(Texto_Auto_CompleteProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(Texto_Auto_CompleteProperty, value)
         End Set
     End Property
 
@@ -514,16 +437,6 @@ Public Class JaltaRioDatePicker
         End Set
     End Property
 
-    Public Shared ReadOnly MaxLengthProperty As DependencyProperty = DependencyProperty.Register("MaxLength", GetType(Integer), GetType(JaltaRioDatePicker))
-    Public Property MaxLength As Integer
-        Get
-            Return CType(GetValue(MaxLengthProperty), Integer)
-        End Get
-        Set(value As Integer)
-            SetValue(MaxLengthProperty, value)
-        End Set
-    End Property
-
     Public Shared ReadOnly Campo_EnableProperty As DependencyProperty = DependencyProperty.Register("Campo_Enable", GetType(Boolean), GetType(JaltaRioDatePicker))
     Public Property Campo_Enable As Boolean
         Get
@@ -574,16 +487,6 @@ Public Class JaltaRioDatePicker
         End Set
     End Property
 
-    Public Shared ReadOnly IdentificacaoProperty As DependencyProperty = DependencyProperty.Register("Identificacao", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Identificacao As String
-        Get
-            Return CType(GetValue(IdentificacaoProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(IdentificacaoProperty, value)
-        End Set
-    End Property
-
     Public Shared ReadOnly Data_ObrigatoriaProperty As DependencyProperty = DependencyProperty.Register("Data_Obrigatoria", GetType(Boolean), GetType(JaltaRioDatePicker))
     Public Property Data_Obrigatoria As Boolean
         Get
@@ -591,16 +494,6 @@ Public Class JaltaRioDatePicker
         End Get
         Set(value As Boolean)
             SetValue(Data_ObrigatoriaProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly SiglaProperty As DependencyProperty = DependencyProperty.Register("Sigla", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Sigla As String
-        Get
-            Return CType(GetValue(SiglaProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(SiglaProperty, value)
         End Set
     End Property
 
@@ -654,13 +547,23 @@ Public Class JaltaRioDatePicker
         End Set
     End Property
 
-    Public Shared ReadOnly EditavelProperty As DependencyProperty = DependencyProperty.Register("Editavel", GetType(Object), GetType(JaltaRioDatePicker))
-    Public Property Editavel As Object
+    Public Shared ReadOnly DisplayDateStartProperty As DependencyProperty = DependencyProperty.Register("DisplayDateStart", GetType(String), GetType(JaltaRioDatePicker))
+    Public Property DisplayDateStart As String
         Get
-            Return CType(GetValue(EditavelProperty), Object)
+            Return CType(GetValue(DisplayDateStartProperty), String)
         End Get
-        Set(value As Object)
-            SetValue(EditavelProperty, value)
+        Set(value As String)
+            SetValue(DisplayDateStartProperty, value)
+        End Set
+    End Property
+
+    Public Shared ReadOnly DisplayDateEndProperty As DependencyProperty = DependencyProperty.Register("DisplayDateEnd", GetType(String), GetType(JaltaRioDatePicker))
+    Public Property DisplayDateEnd As String
+        Get
+            Return CType(GetValue(DisplayDateEndProperty), String)
+        End Get
+        Set(value As String)
+            SetValue(DisplayDateEndProperty, value)
         End Set
     End Property
 
@@ -671,16 +574,6 @@ Public Class JaltaRioDatePicker
         End Get
         Set(value As Object)
             SetValue(BordasAredondadasProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Apenas_LeituraProperty As DependencyProperty = DependencyProperty.Register("Apenas_Leitura", GetType(Object), GetType(JaltaRioDatePicker))
-    Public Property Apenas_Leitura As Object
-        Get
-            Return CType(GetValue(Apenas_LeituraProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(Apenas_LeituraProperty, value)
         End Set
     End Property
 
@@ -774,16 +667,6 @@ Public Class JaltaRioDatePicker
         End Set
     End Property
 
-    Public Shared ReadOnly ValorMaximoProperty As DependencyProperty = DependencyProperty.Register("ValorMaximo", GetType(Object), GetType(JaltaRioDatePicker))
-    Public Property ValorMaximo As Object
-        Get
-            Return CType(GetValue(ValorMaximoProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(ValorMaximoProperty, value)
-        End Set
-    End Property
-
     Public Shared ReadOnly ValorMinimoProperty As DependencyProperty = DependencyProperty.Register("ValorMinimo", GetType(Object), GetType(JaltaRioDatePicker))
     Public Property ValorMinimo As Object
         Get
@@ -804,56 +687,6 @@ Public Class JaltaRioDatePicker
         End Set
     End Property
 
-    Public Shared ReadOnly JaltaRio_IgnoraAtalhoProperty As DependencyProperty = DependencyProperty.Register("JaltaRio_IgnoraAtalho", GetType(Object), GetType(JaltaRioDatePicker))
-    Public Property JaltaRio_IgnoraAtalho As Object
-        Get
-            Return CType(GetValue(JaltaRio_IgnoraAtalhoProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(JaltaRio_IgnoraAtalhoProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Label_TextoProperty As DependencyProperty = DependencyProperty.Register("Label_Texto", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Label_Texto As String
-        Get
-            Return CType(GetValue(Label_TextoProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(Label_TextoProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Foco_Proximo_ControleProperty As DependencyProperty = DependencyProperty.Register("Foco_Proximo_Controle", GetType(Object), GetType(JaltaRioDatePicker))
-    Public Property Foco_Proximo_Controle As Object
-        Get
-            Return CType(GetValue(Foco_Proximo_ControleProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(Foco_Proximo_ControleProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Foco_Controle_AnteriorProperty As DependencyProperty = DependencyProperty.Register("Foco_Controle_Anterior", GetType(Object), GetType(JaltaRioDatePicker))
-    Public Property Foco_Controle_Anterior As Object
-        Get
-            Return CType(GetValue(Foco_Controle_AnteriorProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(Foco_Controle_AnteriorProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly LabelProperty As DependencyProperty = DependencyProperty.Register("Label", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Label As String
-        Get
-            Return CType(GetValue(LabelProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(LabelProperty, value)
-        End Set
-    End Property
-
     Public Shared ReadOnly DateTimeProperty As DependencyProperty = DependencyProperty.Register("DateTime", GetType(Object), GetType(JaltaRioDatePicker))
     Public Property DateTime As Object
         Get
@@ -864,16 +697,6 @@ Public Class JaltaRioDatePicker
         End Set
     End Property
 
-    Public Shared ReadOnly PlaceholderProperty As DependencyProperty = DependencyProperty.Register("Placeholder", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Placeholder As String
-        Get
-            Return CType(GetValue(PlaceholderProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(PlaceholderProperty, value)
-        End Set
-    End Property
-
     Public Shared ReadOnly AutoFill_DateProperty As DependencyProperty = DependencyProperty.Register("AutoFill_Date", GetType(Boolean), GetType(JaltaRioDatePicker))
     Public Property AutoFill_Date As Boolean
         Get
@@ -881,126 +704,6 @@ Public Class JaltaRioDatePicker
         End Get
         Set(value As Boolean)
             SetValue(AutoFill_DateProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly ReadonlyProperty As DependencyProperty = DependencyProperty.Register("Readonly", GetType(Boolean), GetType(JaltaRioDatePicker))
-    Public Property [Readonly] As Boolean
-        Get
-            Return CType(GetValue(ReadonlyProperty), Boolean)
-        End Get
-        Set(value As Boolean)
-            SetValue(ReadonlyProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly DescriptionProperty As DependencyProperty = DependencyProperty.Register("Description", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Description As String
-        Get
-            Return CType(GetValue(DescriptionProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(DescriptionProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly LetraMaiusculaProperty As DependencyProperty = DependencyProperty.Register("LetraMaiuscula", GetType(Boolean), GetType(JaltaRioDatePicker))
-    Public Property LetraMaiuscula As Boolean
-        Get
-            Return CType(GetValue(LetraMaiusculaProperty), Boolean)
-        End Get
-        Set(value As Boolean)
-            SetValue(LetraMaiusculaProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly MensagemQuandoConteudoInvalidoProperty As DependencyProperty = DependencyProperty.Register("MensagemQuandoConteudoInvalido", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property MensagemQuandoConteudoInvalido As String
-        Get
-            Return CType(GetValue(MensagemQuandoConteudoInvalidoProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(MensagemQuandoConteudoInvalidoProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly MyToolTipStyleProperty As DependencyProperty = DependencyProperty.Register("MyToolTipStyle", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property MyToolTipStyle As String
-        Get
-            Return CType(GetValue(MyToolTipStyleProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(MyToolTipStyleProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly TitleProperty As DependencyProperty = DependencyProperty.Register("Title", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Title As String
-        Get
-            Return CType(GetValue(TitleProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(TitleProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly ToolTipBackgroundProperty As DependencyProperty = DependencyProperty.Register("ToolTipBackground", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property ToolTipBackground As String
-        Get
-            Return CType(GetValue(ToolTipBackgroundProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(ToolTipBackgroundProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly ToolTipLocationProperty As DependencyProperty = DependencyProperty.Register("ToolTipLocation", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property ToolTipLocation As String
-        Get
-            Return CType(GetValue(ToolTipLocationProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(ToolTipLocationProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly ToolTipStyleProperty As DependencyProperty = DependencyProperty.Register("ToolTipStyle", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property ToolTipStyle As String
-        Get
-            Return CType(GetValue(ToolTipStyleProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(ToolTipStyleProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly NomeVariavelBancoProperty As DependencyProperty = DependencyProperty.Register("NomeVariavelBanco", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property NomeVariavelBanco As String
-        Get
-            Return CType(GetValue(NomeVariavelBancoProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(NomeVariavelBancoProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Variavel_RetornoProperty As DependencyProperty = DependencyProperty.Register("Variavel_Retorno", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Variavel_Retorno As String
-        Get
-            Return CType(GetValue(Variavel_RetornoProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(Variavel_RetornoProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Numero_Tela_InfoProperty As DependencyProperty = DependencyProperty.Register("Numero_Tela_Info", GetType(Integer), GetType(JaltaRioDatePicker))
-    Public Property Numero_Tela_Info As Integer
-        Get
-            Return CType(GetValue(Numero_Tela_InfoProperty), Integer)
-        End Get
-        Set(value As Integer)
-            SetValue(Numero_Tela_InfoProperty, value)
         End Set
     End Property
 
@@ -1044,56 +747,6 @@ Public Class JaltaRioDatePicker
         End Set
     End Property
 
-    Public Shared ReadOnly LabelTextProperty As DependencyProperty = DependencyProperty.Register("LabelText", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property LabelText As String
-        Get
-            Return CType(GetValue(LabelTextProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(LabelTextProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Mensagem_Erro_ObrigatorioProperty As DependencyProperty = DependencyProperty.Register("Mensagem_Erro_Obrigatorio", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Mensagem_Erro_Obrigatorio As String
-        Get
-            Return CType(GetValue(Mensagem_Erro_ObrigatorioProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(Mensagem_Erro_ObrigatorioProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Texto_TituloProperty As DependencyProperty = DependencyProperty.Register("Texto_Titulo", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Texto_Titulo As String
-        Get
-            Return CType(GetValue(Texto_TituloProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(Texto_TituloProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Proxima_Tecla_EnterProperty As DependencyProperty = DependencyProperty.Register("Proxima_Tecla_Enter", GetType(Object), GetType(JaltaRioDatePicker))
-    Public Property Proxima_Tecla_Enter As Object
-        Get
-            Return CType(GetValue(Proxima_Tecla_EnterProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(Proxima_Tecla_EnterProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Tipo_FocoProperty As DependencyProperty = DependencyProperty.Register("Tipo_Foco", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Tipo_Foco As String
-        Get
-            Return CType(GetValue(Tipo_FocoProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(Tipo_FocoProperty, value)
-        End Set
-    End Property
-
     Public Shared ReadOnly Mostrar_LabelProperty As DependencyProperty = DependencyProperty.Register("Mostrar_Label", GetType(Boolean), GetType(JaltaRioDatePicker))
     Public Property Mostrar_Label As Boolean
         Get
@@ -1101,46 +754,6 @@ Public Class JaltaRioDatePicker
         End Get
         Set(value As Boolean)
             SetValue(Mostrar_LabelProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly RotuloProperty As DependencyProperty = DependencyProperty.Register("Rotulo", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Rotulo As String
-        Get
-            Return CType(GetValue(RotuloProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(RotuloProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Foco_Ao_ClicarProperty As DependencyProperty = DependencyProperty.Register("Foco_Ao_Clicar", GetType(Boolean), GetType(JaltaRioDatePicker))
-    Public Property Foco_Ao_Clicar As Boolean
-        Get
-            Return CType(GetValue(Foco_Ao_ClicarProperty), Boolean)
-        End Get
-        Set(value As Boolean)
-            SetValue(Foco_Ao_ClicarProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly FormatoProperty As DependencyProperty = DependencyProperty.Register("Formato", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Formato As String
-        Get
-            Return CType(GetValue(FormatoProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(FormatoProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Mostrar_LupaProperty As DependencyProperty = DependencyProperty.Register("Mostrar_Lupa", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Mostrar_Lupa As String
-        Get
-            Return CType(GetValue(Mostrar_LupaProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(Mostrar_LupaProperty, value)
         End Set
     End Property
 
@@ -1174,16 +787,6 @@ Public Class JaltaRioDatePicker
         End Set
     End Property
 
-    Public Shared ReadOnly DetalhesProperty As DependencyProperty = DependencyProperty.Register("Detalhes", GetType(Object), GetType(JaltaRioDatePicker))
-    Public Property Detalhes As Object
-        Get
-            Return CType(GetValue(DetalhesProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(DetalhesProperty, value)
-        End Set
-    End Property
-
     Public Shared ReadOnly Aceita_VazioProperty As DependencyProperty = DependencyProperty.Register("Aceita_Vazio", GetType(Boolean), GetType(JaltaRioDatePicker))
     Public Property Aceita_Vazio As Boolean
         Get
@@ -1191,26 +794,6 @@ Public Class JaltaRioDatePicker
         End Get
         Set(value As Boolean)
             SetValue(Aceita_VazioProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Aceita_EspacosProperty As DependencyProperty = DependencyProperty.Register("Aceita_Espacos", GetType(Boolean), GetType(JaltaRioDatePicker))
-    Public Property Aceita_Espacos As Boolean
-        Get
-            Return CType(GetValue(Aceita_EspacosProperty), Boolean)
-        End Get
-        Set(value As Boolean)
-            SetValue(Aceita_EspacosProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Valor_SalvarProperty As DependencyProperty = DependencyProperty.Register("Valor_Salvar", GetType(Object), GetType(JaltaRioDatePicker))
-    Public Property Valor_Salvar As Object
-        Get
-            Return CType(GetValue(Valor_SalvarProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(Valor_SalvarProperty, value)
         End Set
     End Property
 
@@ -1224,33 +807,13 @@ Public Class JaltaRioDatePicker
         End Set
     End Property
 
-    Public Shared ReadOnly WatermarkProperty As DependencyProperty = DependencyProperty.Register("Watermark", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Watermark As String
+    Public Shared ReadOnly FirstDayOfWeekProperty As DependencyProperty = DependencyProperty.Register("FirstDayOfWeek", GetType(String), GetType(JaltaRioDatePicker))
+    Public Property FirstDayOfWeek As String
         Get
-            Return CType(GetValue(WatermarkProperty), String)
+            Return CType(GetValue(FirstDayOfWeekProperty), String)
         End Get
         Set(value As String)
-            SetValue(WatermarkProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Format_MateriaProperty As DependencyProperty = DependencyProperty.Register("Format_Materia", GetType(Integer), GetType(JaltaRioDatePicker))
-    Public Property Format_Materia As Integer
-        Get
-            Return CType(GetValue(Format_MateriaProperty), Integer)
-        End Get
-        Set(value As Integer)
-            SetValue(Format_MateriaProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly HabilitadoProperty As DependencyProperty = DependencyProperty.Register("Habilitado", GetType(Object), GetType(JaltaRioDatePicker))
-    Public Property Habilitado As Object
-        Get
-            Return CType(GetValue(HabilitadoProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(HabilitadoProperty, value)
+            SetValue(FirstDayOfWeekProperty, value)
         End Set
     End Property
 
@@ -1264,36 +827,6 @@ Public Class JaltaRioDatePicker
         End Set
     End Property
 
-    Public Shared ReadOnly DataObjectProperty As DependencyProperty = DependencyProperty.Register("DataObject", GetType(Object), GetType(JaltaRioDatePicker))
-    Public Property DataObject As Object
-        Get
-            Return CType(GetValue(DataObjectProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(DataObjectProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly ValueColumnProperty As DependencyProperty = DependencyProperty.Register("ValueColumn", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property ValueColumn As String
-        Get
-            Return CType(GetValue(ValueColumnProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(ValueColumnProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Mensagem_AvisoProperty As DependencyProperty = DependencyProperty.Register("Mensagem_Aviso", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Mensagem_Aviso As String
-        Get
-            Return CType(GetValue(Mensagem_AvisoProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(Mensagem_AvisoProperty, value)
-        End Set
-    End Property
-
     Public Shared ReadOnly Borda_FocoProperty As DependencyProperty = DependencyProperty.Register("Borda_Foco", GetType(String), GetType(JaltaRioDatePicker))
     Public Property Borda_Foco As String
         Get
@@ -1301,16 +834,6 @@ Public Class JaltaRioDatePicker
         End Get
         Set(value As String)
             SetValue(Borda_FocoProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Tipo_BuscaProperty As DependencyProperty = DependencyProperty.Register("Tipo_Busca", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Tipo_Busca As String
-        Get
-            Return CType(GetValue(Tipo_BuscaProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(Tipo_BuscaProperty, value)
         End Set
     End Property
 
@@ -1324,16 +847,6 @@ Public Class JaltaRioDatePicker
         End Set
     End Property
 
-    Public Shared ReadOnly Mensagem_Erro_VisivelProperty As DependencyProperty = DependencyProperty.Register("Mensagem_Erro_Visivel", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Mensagem_Erro_Visivel As String
-        Get
-            Return CType(GetValue(Mensagem_Erro_VisivelProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(Mensagem_Erro_VisivelProperty, value)
-        End Set
-    End Property
-
     Public Shared ReadOnly Barra_Lateral_CorProperty As DependencyProperty = DependencyProperty.Register("Barra_Lateral_Cor", GetType(String), GetType(JaltaRioDatePicker))
     Public Property Barra_Lateral_Cor As String
         Get
@@ -1341,26 +854,6 @@ Public Class JaltaRioDatePicker
         End Get
         Set(value As String)
             SetValue(Barra_Lateral_CorProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Mostrar_TituloProperty As DependencyProperty = DependencyProperty.Register("Mostrar_Titulo", GetType(Boolean), GetType(JaltaRioDatePicker))
-    Public Property Mostrar_Titulo As Boolean
-        Get
-            Return CType(GetValue(Mostrar_TituloProperty), Boolean)
-        End Get
-        Set(value As Boolean)
-            SetValue(Mostrar_TituloProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Text_TituloProperty As DependencyProperty = DependencyProperty.Register("Text_Titulo", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Text_Titulo As String
-        Get
-            Return CType(GetValue(Text_TituloProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(Text_TituloProperty, value)
         End Set
     End Property
 
@@ -1404,26 +897,6 @@ Public Class JaltaRioDatePicker
         End Set
     End Property
 
-    Public Shared ReadOnly PlaceHolder_TextProperty As DependencyProperty = DependencyProperty.Register("PlaceHolder_Text", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property PlaceHolder_Text As String
-        Get
-            Return CType(GetValue(PlaceHolder_TextProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(PlaceHolder_TextProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly ValidacaoProperty As DependencyProperty = DependencyProperty.Register("Validacao", GetType(Object), GetType(JaltaRioDatePicker))
-    Public Property Validacao As Object
-        Get
-            Return CType(GetValue(ValidacaoProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(ValidacaoProperty, value)
-        End Set
-    End Property
-
     Public Shared ReadOnly Titulo_WidthProperty As DependencyProperty = DependencyProperty.Register("Titulo_Width", GetType(Double), GetType(JaltaRioDatePicker))
     Public Property Titulo_Width As Double
         Get
@@ -1431,16 +904,6 @@ Public Class JaltaRioDatePicker
         End Get
         Set(value As Double)
             SetValue(Titulo_WidthProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly HeaderProperty As DependencyProperty = DependencyProperty.Register("Header", GetType(String), GetType(JaltaRioDatePicker))
-    Public Property Header As String
-        Get
-            Return CType(GetValue(HeaderProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(HeaderProperty, value)
         End Set
     End Property
 
@@ -1461,26 +924,6 @@ Public Class JaltaRioDatePicker
         End Get
         Set(value As Double)
             SetValue(CaptionMaxWidthProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly CampoObrigatorioProperty As DependencyProperty = DependencyProperty.Register("CampoObrigatorio", GetType(Object), GetType(JaltaRioDatePicker))
-    Public Property CampoObrigatorio As Object
-        Get
-            Return CType(GetValue(CampoObrigatorioProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(CampoObrigatorioProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly DisplayNameProperty As DependencyProperty = DependencyProperty.Register("DisplayName", GetType(Object), GetType(JaltaRioDatePicker))
-    Public Property DisplayName As Object
-        Get
-            Return CType(GetValue(DisplayNameProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(DisplayNameProperty, value)
         End Set
     End Property
 

@@ -1,5 +1,76 @@
+''' <summary>
+''' Rótulo das telas. Text, Frase e Texto viram o conteúdo; um rótulo Pinavel pode ser fixado
+''' (Pinado) com um clique, para a tela manter o valor do campo dele no próximo lançamento.
+''' </summary>
 Public Class JaltaRioLabel
     Inherits Label
+
+    Public Shared ReadOnly TextProperty As DependencyProperty = DependencyProperty.Register("Text", GetType(String), GetType(JaltaRioLabel), New PropertyMetadata(Nothing, AddressOf Texto_Mudou))
+    Public Shared ReadOnly FraseProperty As DependencyProperty = DependencyProperty.Register("Frase", GetType(String), GetType(JaltaRioLabel), New PropertyMetadata(Nothing, AddressOf Texto_Mudou))
+    Public Shared ReadOnly TextoProperty As DependencyProperty = DependencyProperty.Register("Texto", GetType(String), GetType(JaltaRioLabel), New PropertyMetadata(Nothing, AddressOf Texto_Mudou))
+    Public Shared ReadOnly PinavelProperty As DependencyProperty = DependencyProperty.Register("Pinavel", GetType(Boolean), GetType(JaltaRioLabel), New PropertyMetadata(False))
+    Public Shared ReadOnly PinadoProperty As DependencyProperty = DependencyProperty.Register("Pinado", GetType(Boolean), GetType(JaltaRioLabel), New FrameworkPropertyMetadata(False, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault))
+
+    Public Property Text As String
+        Get
+            Return CStr(GetValue(TextProperty))
+        End Get
+        Set(value As String)
+            SetValue(TextProperty, value)
+        End Set
+    End Property
+
+    Public Property Frase As String
+        Get
+            Return CStr(GetValue(FraseProperty))
+        End Get
+        Set(value As String)
+            SetValue(FraseProperty, value)
+        End Set
+    End Property
+
+    Public Property Texto As String
+        Get
+            Return CStr(GetValue(TextoProperty))
+        End Get
+        Set(value As String)
+            SetValue(TextoProperty, value)
+        End Set
+    End Property
+
+    ''' <summary>O usuário pode fixar o rótulo com um clique.</summary>
+    Public Property Pinavel As Boolean
+        Get
+            Return CBool(GetValue(PinavelProperty))
+        End Get
+        Set(value As Boolean)
+            SetValue(PinavelProperty, value)
+        End Set
+    End Property
+
+    ''' <summary>O rótulo está fixado.</summary>
+    Public Property Pinado As Boolean
+        Get
+            Return CBool(GetValue(PinadoProperty))
+        End Get
+        Set(value As Boolean)
+            SetValue(PinadoProperty, value)
+        End Set
+    End Property
+
+    Private Shared Sub Texto_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim Rotulo As JaltaRioLabel = CType(d, JaltaRioLabel)
+        If Rotulo.Content Is Nothing OrElse TypeOf Rotulo.Content Is String AndAlso CStr(Rotulo.Content) = CStr(e.OldValue) Then Rotulo.Content = e.NewValue
+    End Sub
+
+    Protected Overrides Sub OnMouseLeftButtonUp(e As MouseButtonEventArgs)
+        MyBase.OnMouseLeftButtonUp(e)
+        If Pinavel AndAlso IsEnabled Then
+            Pinado = Not Pinado
+            FontWeight = If(Pinado, FontWeights.Bold, FontWeights.Normal)
+            e.Handled = True
+        End If
+    End Sub
 
     #Region "Propriedades das telas"
     ' Valores que as telas definem no XAML; os estilos e modelos do controle os leem.
@@ -11,36 +82,6 @@ Public Class JaltaRioLabel
         End Get
         Set(value As Object)
             SetValue(Pinar_CondicionalProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly FraseProperty As DependencyProperty = DependencyProperty.Register("Frase", GetType(String), GetType(JaltaRioLabel))
-    Public Property Frase As String
-        Get
-            Return CType(GetValue(FraseProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(FraseProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly TextProperty As DependencyProperty = DependencyProperty.Register("Text", GetType(Object), GetType(JaltaRioLabel))
-    Public Property Text As Object
-        Get
-            Return CType(GetValue(TextProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(TextProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly TextoProperty As DependencyProperty = DependencyProperty.Register("Texto", GetType(String), GetType(JaltaRioLabel))
-    Public Property Texto As String
-        Get
-            Return CType(GetValue(TextoProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(TextoProperty, value)
         End Set
     End Property
 
@@ -111,16 +152,6 @@ Public Class JaltaRioLabel
         End Get
         Set(value As Boolean)
             SetValue(PinarNoLabelProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly PinadoProperty As DependencyProperty = DependencyProperty.Register("Pinado", GetType(Boolean), GetType(JaltaRioLabel))
-    Public Property Pinado As Boolean
-        Get
-            Return CType(GetValue(PinadoProperty), Boolean)
-        End Get
-        Set(value As Boolean)
-            SetValue(PinadoProperty, value)
         End Set
     End Property
     #End Region

@@ -1,5 +1,33 @@
+Imports System.Windows.Threading
+
+''' <summary>Lista das telas; Seta_Foco_Item leva o foco a um item (ou, sem itens, a outro controle).</summary>
 Public Class JaltaRioListBox
     Inherits ListBox
+    Implements IJaltaRioControleBasico, IControle_Text_Align
+
+    ''' <summary>Seleciona o item da posição e põe o foco nele.</summary>
+    Public Sub Seta_Foco_Item(Indice As Integer)
+        Seta_Foco_Item(Nothing, Indice)
+    End Sub
+
+    ''' <summary>Seleciona o item da posição e põe o foco nele; sem esse item, o foco vai para Alternativo.</summary>
+    Public Sub Seta_Foco_Item(Alternativo As UIElement, Indice As Integer)
+        If Indice < 0 OrElse Indice >= Items.Count Then
+            If Alternativo IsNot Nothing Then Alternativo.Focus()
+            Return
+        End If
+        SelectedIndex = Indice
+        ScrollIntoView(Items(Indice))
+        Dim Item As ListBoxItem = TryCast(ItemContainerGenerator.ContainerFromIndex(Indice), ListBoxItem)
+        If Item IsNot Nothing Then
+            Item.Focus()
+        Else
+            Dispatcher.BeginInvoke(DispatcherPriority.Loaded, New Action(Sub()
+                                                                                Dim Gerado As ListBoxItem = TryCast(ItemContainerGenerator.ContainerFromIndex(Indice), ListBoxItem)
+                                                                                If Gerado IsNot Nothing Then Gerado.Focus() Else Focus()
+                                                                            End Sub))
+        End If
+    End Sub
 
     #Region "Propriedades das telas"
     ' Valores que as telas definem no XAML; os estilos e modelos do controle os leem.

@@ -1,5 +1,65 @@
+''' <summary>
+''' Botão de opção das telas: avisa antes de marcar (Before_Checked, que pode cancelar) e depois de
+''' marcar ou desmarcar (After_Checked/After_UnChecked).
+''' </summary>
 Public Class JaltaRioRadioButton
     Inherits RadioButton
+    Implements IJaltaRioControleBasico, IControle_Text_Align
+
+    Public Event Before_Checked(sender As Object, e As Before_Check_UnCheckedEventArgs)
+    Public Event After_Checked(sender As Object, e As RoutedEventArgs)
+    Public Event After_UnChecked(sender As Object, e As RoutedEventArgs)
+
+    Public Shared ReadOnly TextoProperty As DependencyProperty = DependencyProperty.Register("Texto", GetType(String), GetType(JaltaRioRadioButton), New PropertyMetadata(Nothing, AddressOf Texto_Mudou))
+    Public Shared ReadOnly HabilitadoProperty As DependencyProperty = DependencyProperty.Register("Habilitado", GetType(Boolean), GetType(JaltaRioRadioButton), New PropertyMetadata(True, AddressOf Habilitado_Mudou))
+
+    ''' <summary>Texto do botão (vira o conteúdo quando não há outro).</summary>
+    Public Property Texto As String
+        Get
+            Return CStr(GetValue(TextoProperty))
+        End Get
+        Set(value As String)
+            SetValue(TextoProperty, value)
+        End Set
+    End Property
+
+    ''' <summary>O mesmo que IsEnabled, como o XAML das telas o escreve.</summary>
+    Public Property Habilitado As Boolean
+        Get
+            Return CBool(GetValue(HabilitadoProperty))
+        End Get
+        Set(value As Boolean)
+            SetValue(HabilitadoProperty, value)
+        End Set
+    End Property
+
+    Private Shared Sub Texto_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim Botao As JaltaRioRadioButton = CType(d, JaltaRioRadioButton)
+        If Botao.Content Is Nothing Then Botao.Content = e.NewValue
+    End Sub
+
+    Private Shared Sub Habilitado_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        CType(d, JaltaRioRadioButton).IsEnabled = CBool(e.NewValue)
+    End Sub
+
+    Protected Overrides Sub OnToggle()
+        If IsChecked <> True Then
+            Dim Args As New Before_Check_UnCheckedEventArgs()
+            RaiseEvent Before_Checked(Me, Args)
+            If Args.Cancelar Then Return
+        End If
+        MyBase.OnToggle()
+    End Sub
+
+    Protected Overrides Sub OnChecked(e As RoutedEventArgs)
+        MyBase.OnChecked(e)
+        RaiseEvent After_Checked(Me, e)
+    End Sub
+
+    Protected Overrides Sub OnUnchecked(e As RoutedEventArgs)
+        MyBase.OnUnchecked(e)
+        RaiseEvent After_UnChecked(Me, e)
+    End Sub
 
     #Region "Propriedades das telas"
     ' Valores que as telas definem no XAML; os estilos e modelos do controle os leem.
@@ -21,16 +81,6 @@ Public Class JaltaRioRadioButton
         End Get
         Set(value As String)
             SetValue(Parent_BackgroundProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly HabilitadoProperty As DependencyProperty = DependencyProperty.Register("Habilitado", GetType(Boolean), GetType(JaltaRioRadioButton))
-    Public Property Habilitado As Boolean
-        Get
-            Return CType(GetValue(HabilitadoProperty), Boolean)
-        End Get
-        Set(value As Boolean)
-            SetValue(HabilitadoProperty, value)
         End Set
     End Property
 
@@ -61,16 +111,6 @@ Public Class JaltaRioRadioButton
         End Get
         Set(value As String)
             SetValue(TextProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly TextoProperty As DependencyProperty = DependencyProperty.Register("Texto", GetType(String), GetType(JaltaRioRadioButton))
-    Public Property Texto As String
-        Get
-            Return CType(GetValue(TextoProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(TextoProperty, value)
         End Set
     End Property
 

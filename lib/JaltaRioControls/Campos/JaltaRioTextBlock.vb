@@ -1,5 +1,14 @@
+Imports System.ComponentModel
+
+''' <summary>Texto das telas; avisa TextChanged quando o texto muda (por ligação ou código).</summary>
 Public Class JaltaRioTextBlock
     Inherits TextBlock
+
+    Public Event TextChanged(sender As Object, e As EventArgs)
+
+    Public Sub New()
+        DependencyPropertyDescriptor.FromProperty(TextProperty, GetType(TextBlock)).AddValueChanged(Me, Sub(s, e) RaiseEvent TextChanged(Me, e))
+    End Sub
 
     #Region "Propriedades das telas"
     ' Valores que as telas definem no XAML; os estilos e modelos do controle os leem.

@@ -1,18 +1,85 @@
+''' <summary>
+''' Texto que mostra um número: o Valor aparece com o formato da tela (StringFormat, FormatString,
+''' Formato "Moeda") ou com as casas decimais (DecimalPlaces, 2 quando não dadas).
+''' </summary>
 Public Class JaltaRioTextBlockNumerico
     Inherits TextBlock
 
-    #Region "Propriedades das telas"
-    ' Valores que as telas definem no XAML; os estilos e modelos do controle os leem.
+    Public Shared ReadOnly ValorProperty As DependencyProperty = DependencyProperty.Register("Valor", GetType(Object), GetType(JaltaRioTextBlockNumerico), New PropertyMetadata(Nothing, AddressOf Formato_Mudou))
+    Public Shared ReadOnly StringFormatProperty As DependencyProperty = DependencyProperty.Register("StringFormat", GetType(String), GetType(JaltaRioTextBlockNumerico), New PropertyMetadata(Nothing, AddressOf Formato_Mudou))
+    Public Shared ReadOnly FormatStringProperty As DependencyProperty = DependencyProperty.Register("FormatString", GetType(String), GetType(JaltaRioTextBlockNumerico), New PropertyMetadata(Nothing, AddressOf Formato_Mudou))
+    Public Shared ReadOnly FormatoProperty As DependencyProperty = DependencyProperty.Register("Formato", GetType(String), GetType(JaltaRioTextBlockNumerico), New PropertyMetadata(Nothing, AddressOf Formato_Mudou))
+    Public Shared ReadOnly DecimalPlacesProperty As DependencyProperty = DependencyProperty.Register("DecimalPlaces", GetType(Integer), GetType(JaltaRioTextBlockNumerico), New PropertyMetadata(2, AddressOf Formato_Mudou))
 
-    Public Shared ReadOnly FormatStringProperty As DependencyProperty = DependencyProperty.Register("FormatString", GetType(String), GetType(JaltaRioTextBlockNumerico))
+    ''' <summary>Número mostrado (texto vazio quando Nothing).</summary>
+    Public Property Valor As Object
+        Get
+            Return GetValue(ValorProperty)
+        End Get
+        Set(value As Object)
+            SetValue(ValorProperty, value)
+        End Set
+    End Property
+
+    Public Property StringFormat As String
+        Get
+            Return CStr(GetValue(StringFormatProperty))
+        End Get
+        Set(value As String)
+            SetValue(StringFormatProperty, value)
+        End Set
+    End Property
+
     Public Property FormatString As String
         Get
-            Return CType(GetValue(FormatStringProperty), String)
+            Return CStr(GetValue(FormatStringProperty))
         End Get
         Set(value As String)
             SetValue(FormatStringProperty, value)
         End Set
     End Property
+
+    ''' <summary>"Moeda" mostra o valor como dinheiro.</summary>
+    Public Property Formato As String
+        Get
+            Return CStr(GetValue(FormatoProperty))
+        End Get
+        Set(value As String)
+            SetValue(FormatoProperty, value)
+        End Set
+    End Property
+
+    Public Property DecimalPlaces As Integer
+        Get
+            Return CInt(GetValue(DecimalPlacesProperty))
+        End Get
+        Set(value As Integer)
+            SetValue(DecimalPlacesProperty, value)
+        End Set
+    End Property
+
+    Private Shared Sub Formato_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim Bloco As JaltaRioTextBlockNumerico = CType(d, JaltaRioTextBlockNumerico)
+        If Bloco.ReadLocalValue(ValorProperty) Is DependencyProperty.UnsetValue Then Return
+        Bloco.Text = Bloco.Texto_Formatado()
+    End Sub
+
+    ''' <summary>O texto do valor no formato do bloco.</summary>
+    Public Function Texto_Formatado() As String
+        If Valor Is Nothing OrElse TypeOf Valor Is String AndAlso CStr(Valor) = "" Then Return ""
+        Dim Numero As Decimal
+        If TypeOf Valor Is String Then
+            Numero = Regras_Numericas.Converter(CStr(Valor))
+        Else
+            Numero = Convert.ToDecimal(Valor)
+        End If
+        Dim Formato_Usado As String = If(Not String.IsNullOrEmpty(StringFormat), StringFormat, FormatString)
+        If String.IsNullOrEmpty(Formato_Usado) AndAlso String.Equals(Formato, "Moeda", StringComparison.OrdinalIgnoreCase) Then Formato_Usado = "C" & DecimalPlaces
+        Return Regras_Numericas.Formatar(Numero, Formato_Usado, DecimalPlaces)
+    End Function
+
+    #Region "Propriedades das telas"
+    ' Valores que as telas definem no XAML; os estilos e modelos do controle os leem.
 
     Public Shared ReadOnly Classe_TextoProperty As DependencyProperty = DependencyProperty.Register("Classe_Texto", GetType(String), GetType(JaltaRioTextBlockNumerico))
     Public Property Classe_Texto As String
@@ -44,16 +111,6 @@ Public Class JaltaRioTextBlockNumerico
         End Set
     End Property
 
-    Public Shared ReadOnly DecimalPlacesProperty As DependencyProperty = DependencyProperty.Register("DecimalPlaces", GetType(Integer), GetType(JaltaRioTextBlockNumerico))
-    Public Property DecimalPlaces As Integer
-        Get
-            Return CType(GetValue(DecimalPlacesProperty), Integer)
-        End Get
-        Set(value As Integer)
-            SetValue(DecimalPlacesProperty, value)
-        End Set
-    End Property
-
     Public Shared ReadOnly ZeroValorProperty As DependencyProperty = DependencyProperty.Register("ZeroValor", GetType(Boolean), GetType(JaltaRioTextBlockNumerico))
     Public Property ZeroValor As Boolean
         Get
@@ -61,16 +118,6 @@ Public Class JaltaRioTextBlockNumerico
         End Get
         Set(value As Boolean)
             SetValue(ZeroValorProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly ValorProperty As DependencyProperty = DependencyProperty.Register("Valor", GetType(Object), GetType(JaltaRioTextBlockNumerico))
-    Public Property Valor As Object
-        Get
-            Return CType(GetValue(ValorProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(ValorProperty, value)
         End Set
     End Property
 
@@ -111,16 +158,6 @@ Public Class JaltaRioTextBlockNumerico
         End Get
         Set(value As Boolean)
             SetValue(TabStopProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly FormatoProperty As DependencyProperty = DependencyProperty.Register("Formato", GetType(String), GetType(JaltaRioTextBlockNumerico))
-    Public Property Formato As String
-        Get
-            Return CType(GetValue(FormatoProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(FormatoProperty, value)
         End Set
     End Property
 
@@ -181,16 +218,6 @@ Public Class JaltaRioTextBlockNumerico
         End Get
         Set(value As String)
             SetValue(PropriedadeProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly StringFormatProperty As DependencyProperty = DependencyProperty.Register("StringFormat", GetType(String), GetType(JaltaRioTextBlockNumerico))
-    Public Property StringFormat As String
-        Get
-            Return CType(GetValue(StringFormatProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(StringFormatProperty, value)
         End Set
     End Property
 

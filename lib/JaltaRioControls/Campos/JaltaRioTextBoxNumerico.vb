@@ -1,5 +1,174 @@
+''' <summary>
+''' Campo numérico: o texto digitado vira o Valor (Decimal) e, ao sair do campo, volta formatado com as
+''' casas decimais do campo; recusa o que não formaria um número válido e avisa um valor fora dos
+''' limites (Valor_Minimo/Valor_Maximo).
+''' </summary>
 Public Class JaltaRioTextBoxNumerico
     Inherits JaltaRioTextBox
+
+    Private _Atualizando As Boolean
+
+    Public Sub New()
+        HorizontalContentAlignment = HorizontalAlignment.Right
+        Text = Regras_Numericas.Formatar(0D, Casas_Decimais)
+    End Sub
+
+    Public Shared ReadOnly Valor_ChangedEvent As RoutedEvent = EventManager.RegisterRoutedEvent("Valor_Changed", RoutingStrategy.Bubble, GetType(RoutedEventHandler), GetType(JaltaRioTextBoxNumerico))
+
+    ''' <summary>O valor do campo mudou (digitação ou código).</summary>
+    Public Custom Event Valor_Changed As RoutedEventHandler
+        AddHandler(value As RoutedEventHandler)
+            [AddHandler](Valor_ChangedEvent, value)
+        End AddHandler
+        RemoveHandler(value As RoutedEventHandler)
+            [RemoveHandler](Valor_ChangedEvent, value)
+        End RemoveHandler
+        RaiseEvent(sender As Object, e As RoutedEventArgs)
+            Me.RaiseEvent(e)
+        End RaiseEvent
+    End Event
+
+    Public Shared Shadows ReadOnly ValorProperty As DependencyProperty = DependencyProperty.Register("Valor", GetType(Decimal), GetType(JaltaRioTextBoxNumerico), New FrameworkPropertyMetadata(0D, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Valor_Mudou, AddressOf Valor_Coagir))
+    Public Shared ReadOnly Casas_DecimaisProperty As DependencyProperty = DependencyProperty.Register("Casas_Decimais", GetType(Integer), GetType(JaltaRioTextBoxNumerico), New PropertyMetadata(2, AddressOf Formato_Mudou))
+    Public Shared ReadOnly Casas_InteirasProperty As DependencyProperty = DependencyProperty.Register("Casas_Inteiras", GetType(Integer), GetType(JaltaRioTextBoxNumerico), New PropertyMetadata(0))
+    Public Shared ReadOnly Valor_MinimoProperty As DependencyProperty = DependencyProperty.Register("Valor_Minimo", GetType(Decimal?), GetType(JaltaRioTextBoxNumerico), New PropertyMetadata(Nothing))
+    Public Shared Shadows ReadOnly Valor_MaximoProperty As DependencyProperty = DependencyProperty.Register("Valor_Maximo", GetType(Decimal?), GetType(JaltaRioTextBoxNumerico), New PropertyMetadata(Nothing))
+
+    ''' <summary>Valor do campo, arredondado às casas decimais.</summary>
+    Public Shadows Property Valor As Decimal
+        Get
+            Return CDec(GetValue(ValorProperty))
+        End Get
+        Set(value As Decimal)
+            SetValue(ValorProperty, value)
+        End Set
+    End Property
+
+    Public Property Casas_Decimais As Integer
+        Get
+            Return CInt(GetValue(Casas_DecimaisProperty))
+        End Get
+        Set(value As Integer)
+            SetValue(Casas_DecimaisProperty, value)
+        End Set
+    End Property
+
+    ''' <summary>O mesmo que Casas_Decimais, como o XAML das telas o escreve.</summary>
+    Public Property Decimais As Integer
+        Get
+            Return Casas_Decimais
+        End Get
+        Set(value As Integer)
+            Casas_Decimais = value
+        End Set
+    End Property
+
+    ''' <summary>Máximo de algarismos da parte inteira (0 = sem limite).</summary>
+    Public Property Casas_Inteiras As Integer
+        Get
+            Return CInt(GetValue(Casas_InteirasProperty))
+        End Get
+        Set(value As Integer)
+            SetValue(Casas_InteirasProperty, value)
+        End Set
+    End Property
+
+    Public Property Valor_Minimo As Decimal?
+        Get
+            Return CType(GetValue(Valor_MinimoProperty), Decimal?)
+        End Get
+        Set(value As Decimal?)
+            SetValue(Valor_MinimoProperty, value)
+        End Set
+    End Property
+
+    Public Shadows Property Valor_Maximo As Decimal?
+        Get
+            Return CType(GetValue(Valor_MaximoProperty), Decimal?)
+        End Get
+        Set(value As Decimal?)
+            SetValue(Valor_MaximoProperty, value)
+        End Set
+    End Property
+
+    Private Shared Function Valor_Coagir(d As DependencyObject, Valor As Object) As Object
+        Return Regras_Numericas.Arredondar(CDec(Valor), CType(d, JaltaRioTextBoxNumerico).Casas_Decimais)
+    End Function
+
+    Private Shared Sub Valor_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim Campo As JaltaRioTextBoxNumerico = CType(d, JaltaRioTextBoxNumerico)
+        If Not Campo._Atualizando Then Campo.Mostrar_Valor()
+        Campo.RaiseEvent(New RoutedEventArgs(Valor_ChangedEvent, Campo))
+    End Sub
+
+    Private Shared Sub Formato_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim Campo As JaltaRioTextBoxNumerico = CType(d, JaltaRioTextBoxNumerico)
+        Campo.CoerceValue(ValorProperty)
+        If Not Campo.IsKeyboardFocusWithin Then Campo.Mostrar_Valor()
+    End Sub
+
+    Private Sub Mostrar_Valor()
+        _Atualizando = True
+        Try
+            Text = Regras_Numericas.Formatar(Valor, Casas_Decimais)
+        Finally
+            _Atualizando = False
+        End Try
+    End Sub
+
+    Protected Overrides Sub OnPreviewTextInput(e As TextCompositionEventArgs)
+        If Not String.IsNullOrEmpty(e.Text) Then
+            Dim Texto As String = e.Text
+            Dim Separador As String = Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
+            ' O ponto do teclado numérico entra como separador decimal.
+            If Texto = "." AndAlso Separador = "," Then Texto = ","
+            Dim Resultado As String = Text.Remove(SelectionStart, SelectionLength).Insert(SelectionStart, Texto)
+            If Not Regras_Numericas.Digitacao_Valida(Resultado, Casas_Decimais, Aceita_Negativo_Valor(), Casas_Inteiras) Then
+                e.Handled = True
+                Return
+            End If
+            If Texto <> e.Text Then
+                Dim Inicio As Integer = SelectionStart
+                Text = Resultado
+                CaretIndex = Inicio + Texto.Length
+                e.Handled = True
+                Return
+            End If
+        End If
+        MyBase.OnPreviewTextInput(e)
+    End Sub
+
+    Private Function Aceita_Negativo_Valor() As Boolean
+        If DependencyPropertyHelper.GetValueSource(Me, Aceita_NegativoProperty).BaseValueSource = BaseValueSource.Default Then
+            Return Not (Valor_Minimo.HasValue AndAlso Valor_Minimo.Value >= 0)
+        End If
+        Return CBool(GetValue(Aceita_NegativoProperty))
+    End Function
+
+    Protected Overrides Sub OnTextChanged(e As TextChangedEventArgs)
+        MyBase.OnTextChanged(e)
+        If _Atualizando Then Return
+        _Atualizando = True
+        Try
+            Valor = Regras_Numericas.Converter(Text)
+        Finally
+            _Atualizando = False
+        End Try
+    End Sub
+
+    Protected Overrides Sub OnGotKeyboardFocus(e As KeyboardFocusChangedEventArgs)
+        MyBase.OnGotKeyboardFocus(e)
+        SelectAll()
+    End Sub
+
+    Protected Overrides Sub OnLostKeyboardFocus(e As KeyboardFocusChangedEventArgs)
+        MyBase.OnLostKeyboardFocus(e)
+        If IsKeyboardFocusWithin Then Return
+        Mostrar_Valor()
+        If Regras_Validacao.Fora_Limites(Valor, Valor_Minimo, Valor_Maximo) Then
+            Mensagem_Erro = Regras_Validacao.Mensagem_Fora_Limites(Titulo, Valor_Minimo, Valor_Maximo, Casas_Decimais)
+        End If
+    End Sub
 
     #Region "Propriedades das telas"
     ' Valores que as telas definem no XAML; os estilos e modelos do controle os leem.
@@ -44,16 +213,6 @@ Public Class JaltaRioTextBoxNumerico
         End Set
     End Property
 
-    Public Shared ReadOnly Casas_DecimaisProperty As DependencyProperty = DependencyProperty.Register("Casas_Decimais", GetType(Integer), GetType(JaltaRioTextBoxNumerico))
-    Public Property Casas_Decimais As Integer
-        Get
-            Return CType(GetValue(Casas_DecimaisProperty), Integer)
-        End Get
-        Set(value As Integer)
-            SetValue(Casas_DecimaisProperty, value)
-        End Set
-    End Property
-
     Public Shared ReadOnly PrecisaoProperty As DependencyProperty = DependencyProperty.Register("Precisao", GetType(Integer), GetType(JaltaRioTextBoxNumerico))
     Public Property Precisao As Integer
         Get
@@ -71,16 +230,6 @@ Public Class JaltaRioTextBoxNumerico
         End Get
         Set(value As Boolean)
             SetValue(PorcentagemProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly Valor_MinimoProperty As DependencyProperty = DependencyProperty.Register("Valor_Minimo", GetType(Integer), GetType(JaltaRioTextBoxNumerico))
-    Public Property Valor_Minimo As Integer
-        Get
-            Return CType(GetValue(Valor_MinimoProperty), Integer)
-        End Get
-        Set(value As Integer)
-            SetValue(Valor_MinimoProperty, value)
         End Set
     End Property
 
@@ -294,16 +443,6 @@ Public Class JaltaRioTextBoxNumerico
         End Set
     End Property
 
-    Public Shared ReadOnly Valor_ChangedProperty As DependencyProperty = DependencyProperty.Register("Valor_Changed", GetType(String), GetType(JaltaRioTextBoxNumerico))
-    Public Property Valor_Changed As String
-        Get
-            Return CType(GetValue(Valor_ChangedProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(Valor_ChangedProperty, value)
-        End Set
-    End Property
-
     Public Shared ReadOnly IntegerProperty As DependencyProperty = DependencyProperty.Register("Integer", GetType(Object), GetType(JaltaRioTextBoxNumerico))
     Public Property [Integer] As Object
         Get
@@ -321,16 +460,6 @@ Public Class JaltaRioTextBoxNumerico
         End Get
         Set(value As Integer)
             SetValue(Total_DecimaisProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly DecimaisProperty As DependencyProperty = DependencyProperty.Register("Decimais", GetType(Integer), GetType(JaltaRioTextBoxNumerico))
-    Public Property Decimais As Integer
-        Get
-            Return CType(GetValue(DecimaisProperty), Integer)
-        End Get
-        Set(value As Integer)
-            SetValue(DecimaisProperty, value)
         End Set
     End Property
 
