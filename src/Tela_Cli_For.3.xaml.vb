@@ -233,11 +233,11 @@ Partial Public Class Tela_Cli_For
 
 #Region "Funcoes Chamadas Por Vários Pontos"
 
-    Private Sub CarregaFuncionarioCadastrou()
+    Private Sub CarregaFuncionarioCadastrou() Handles Icone_Data_Cadastro.MouseEnter
         Controlador_Cli_For.Carrega_Dados_Funcionario_Cadastrou()
     End Sub
 
-    Private Sub PreencheUltimaCompra()
+    Private Sub PreencheUltimaCompra() Handles Icone_Ultima_Compra.MouseEnter
         Controlador_Cli_For.Preenche_Dados_Ultima_Compra()
     End Sub
 

@@ -20,7 +20,7 @@ Partial Public Class Tela_ProdServ
         Despausa_DirtyChecker()
     End Sub
 
-    Private Sub OnEmployeeSaved()
+    Private Sub OnEmployeeSaved() Handles Icone_Data_Cadastro.MouseEnter
         Controlador_Produtos.Carrega_Dados_Funcionario_Cadastrou()
     End Sub
 
@@ -28,7 +28,7 @@ Partial Public Class Tela_ProdServ
     ''' Each total is computed only when its setting is on. All branches pass branch 0 with
     ''' True; the current branch passes its Ordem with False.
     ''' </summary>
-    Private Sub RefreshStockQuantities()
+    Private Sub RefreshStockQuantities() Handles Icone_Estoque.MouseEnter
         If Controlador_Produtos.Configuracao.MOSTRAR_ESTOQUE_TODAS Then
             Controlador_Produtos.Qtde_Estoque_Todas_Filiais = Classe_ProdServ_Estoque.Quantidade_Em_Estoque(Controlador_Produtos.Linha.Ordem, 0, True)
         End If
