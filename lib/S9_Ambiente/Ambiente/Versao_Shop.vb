@@ -70,5 +70,6 @@ Partial Public Module Ambiente
         Simular_Db_Shop
         B
         TCI_ERP
+        Esportes
     End Enum
 End Module

@@ -1,6 +1,0 @@
-Partial Public Module Ambiente
-
-    Public Enum Tipo_Modulo
-        S9_Gestao
-    End Enum
-End Module
