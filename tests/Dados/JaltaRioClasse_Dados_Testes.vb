@@ -30,21 +30,11 @@ Public Class JaltaRioClasse_Dados_Testes
         End Property
     End Class
 
-    ''' <summary>
-    ''' A context whose model is built without reaching a server: the provider version is given.
-    ''' </summary>
     Public Class Contexto_Teste
         Inherits DbContext
 
-        Private Class Versao_Fixa
-            Implements IManifestTokenResolver
-            Public Function ResolveManifestToken(connection As Common.DbConnection) As String Implements IManifestTokenResolver.ResolveManifestToken
-                Return "2008"
-            End Function
-        End Class
-
         Shared Sub New()
-            AddHandler DbConfiguration.Loaded, Sub(s, e) e.ReplaceService(Of IManifestTokenResolver)(Function(Servico, Chave) New Versao_Fixa)
+            Versao_Fixa.Registrar()
             Database.SetInitializer(Of Contexto_Teste)(Nothing)
         End Sub
 

@@ -1,0 +1,29 @@
+Imports JaltaRio_Classe_Dados
+
+''' <summary>
+''' Row of the table Configuracoes_Ordem_Servico_Situacoes.
+''' </summary>
+Public Class Configuracoes_Ordem_Servico_Situacoes
+    Inherits BindableBase
+
+    Private _Ordem As Integer
+    Public Property Ordem As Integer
+        Get
+            Return _Ordem
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem, value)
+        End Set
+    End Property
+
+    Private _Concluida As String
+    Public Property Concluida As String
+        Get
+            Return _Concluida
+        End Get
+        Set(value As String)
+            SetProperty(_Concluida, value)
+        End Set
+    End Property
+
+End Class

@@ -1,0 +1,49 @@
+Imports JaltaRio_Classe_Dados
+
+''' <summary>
+''' Row of the table Frete.
+''' </summary>
+Public Class Frete
+    Inherits BindableBase
+
+    Private _Ordem As Integer
+    Public Property Ordem As Integer
+        Get
+            Return _Ordem
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem, value)
+        End Set
+    End Property
+
+    Private _Codigo As String
+    Public Property Codigo As String
+        Get
+            Return _Codigo
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo, value)
+        End Set
+    End Property
+
+    Private _Frete_Estado As Decimal
+    Public Property Frete_Estado As Decimal
+        Get
+            Return _Frete_Estado
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Frete_Estado, value)
+        End Set
+    End Property
+
+    Private _Nome As String
+    Public Property Nome As String
+        Get
+            Return _Nome
+        End Get
+        Set(value As String)
+            SetProperty(_Nome, value)
+        End Set
+    End Property
+
+End Class

@@ -1,0 +1,189 @@
+Imports JaltaRio_Classe_Dados
+
+''' <summary>
+''' Row of the table Funcionarios.
+''' </summary>
+Public Class Funcionarios
+    Inherits BindableBase
+
+    Private _Ordem As Integer
+    Public Property Ordem As Integer
+        Get
+            Return _Ordem
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem, value)
+        End Set
+    End Property
+
+    Private _Apelido As String
+    Public Property Apelido As String
+        Get
+            Return _Apelido
+        End Get
+        Set(value As String)
+            SetProperty(_Apelido, value)
+        End Set
+    End Property
+
+    Private _Bairro As String
+    Public Property Bairro As String
+        Get
+            Return _Bairro
+        End Get
+        Set(value As String)
+            SetProperty(_Bairro, value)
+        End Set
+    End Property
+
+    Private _Cargo As String
+    Public Property Cargo As String
+        Get
+            Return _Cargo
+        End Get
+        Set(value As String)
+            SetProperty(_Cargo, value)
+        End Set
+    End Property
+
+    Private _Cidade As String
+    Public Property Cidade As String
+        Get
+            Return _Cidade
+        End Get
+        Set(value As String)
+            SetProperty(_Cidade, value)
+        End Set
+    End Property
+
+    Private _Codigo As String
+    Public Property Codigo As String
+        Get
+            Return _Codigo
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo, value)
+        End Set
+    End Property
+
+    Private _Endereco As String
+    Public Property Endereco As String
+        Get
+            Return _Endereco
+        End Get
+        Set(value As String)
+            SetProperty(_Endereco, value)
+        End Set
+    End Property
+
+    Private _Estado As String
+    Public Property Estado As String
+        Get
+            Return _Estado
+        End Get
+        Set(value As String)
+            SetProperty(_Estado, value)
+        End Set
+    End Property
+
+    Private _Filial_Todas As String
+    Public Property Filial_Todas As String
+        Get
+            Return _Filial_Todas
+        End Get
+        Set(value As String)
+            SetProperty(_Filial_Todas, value)
+        End Set
+    End Property
+
+    Private _Foto_Imagem As Byte()
+    Public Property Foto_Imagem As Byte()
+        Get
+            Return _Foto_Imagem
+        End Get
+        Set(value As Byte())
+            SetProperty(_Foto_Imagem, value)
+        End Set
+    End Property
+
+    Private _ID As Integer
+    Public Property ID As Integer
+        Get
+            Return _ID
+        End Get
+        Set(value As Integer)
+            SetProperty(_ID, value)
+        End Set
+    End Property
+
+    Private _Inativo As Boolean
+    Public Property Inativo As Boolean
+        Get
+            Return _Inativo
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Inativo, value)
+        End Set
+    End Property
+
+    Private _Linha_Banco_Dados As String
+    Public Property Linha_Banco_Dados As String
+        Get
+            Return _Linha_Banco_Dados
+        End Get
+        Set(value As String)
+            SetProperty(_Linha_Banco_Dados, value)
+        End Set
+    End Property
+
+    Private _Nome As String
+    Public Property Nome As String
+        Get
+            Return _Nome
+        End Get
+        Set(value As String)
+            SetProperty(_Nome, value)
+        End Set
+    End Property
+
+    Private _Ordem_Funcionario As Integer
+    Public Property Ordem_Funcionario As Integer
+        Get
+            Return _Ordem_Funcionario
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Funcionario, value)
+        End Set
+    End Property
+
+    Private _Senha As String
+    Public Property Senha As String
+        Get
+            Return _Senha
+        End Get
+        Set(value As String)
+            SetProperty(_Senha, value)
+        End Set
+    End Property
+
+    Private _Senha_Expirada As String
+    Public Property Senha_Expirada As String
+        Get
+            Return _Senha_Expirada
+        End Get
+        Set(value As String)
+            SetProperty(_Senha_Expirada, value)
+        End Set
+    End Property
+
+    Private _Superusuario As Boolean
+    Public Property Superusuario As Boolean
+        Get
+            Return _Superusuario
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Superusuario, value)
+        End Set
+    End Property
+
+End Class

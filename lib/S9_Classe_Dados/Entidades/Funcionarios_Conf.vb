@@ -1,0 +1,79 @@
+Imports JaltaRio_Classe_Dados
+
+''' <summary>
+''' Row of the table Funcionarios_Conf.
+''' </summary>
+Public Class Funcionarios_Conf
+    Inherits BindableBase
+
+    Private _Ordem As Integer
+    Public Property Ordem As Integer
+        Get
+            Return _Ordem
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem, value)
+        End Set
+    End Property
+
+    Private _Cabecalho As String
+    Public Property Cabecalho As String
+        Get
+            Return _Cabecalho
+        End Get
+        Set(value As String)
+            SetProperty(_Cabecalho, value)
+        End Set
+    End Property
+
+    Private _Corporate As String
+    Public Property Corporate As String
+        Get
+            Return _Corporate
+        End Get
+        Set(value As String)
+            SetProperty(_Corporate, value)
+        End Set
+    End Property
+
+    Private _ID As Integer
+    Public Property ID As Integer
+        Get
+            Return _ID
+        End Get
+        Set(value As Integer)
+            SetProperty(_ID, value)
+        End Set
+    End Property
+
+    Private _Pasta As String
+    Public Property Pasta As String
+        Get
+            Return _Pasta
+        End Get
+        Set(value As String)
+            SetProperty(_Pasta, value)
+        End Set
+    End Property
+
+    Private _Template As String
+    Public Property Template As String
+        Get
+            Return _Template
+        End Get
+        Set(value As String)
+            SetProperty(_Template, value)
+        End Set
+    End Property
+
+    Private _Valor_Boolean As Decimal
+    Public Property Valor_Boolean As Decimal
+        Get
+            Return _Valor_Boolean
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Valor_Boolean, value)
+        End Set
+    End Property
+
+End Class

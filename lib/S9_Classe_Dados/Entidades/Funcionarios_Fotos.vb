@@ -1,0 +1,39 @@
+Imports JaltaRio_Classe_Dados
+
+''' <summary>
+''' Row of the table Funcionarios_Fotos.
+''' </summary>
+Public Class Funcionarios_Fotos
+    Inherits BindableBase
+
+    Private _Ordem As Integer
+    Public Property Ordem As Integer
+        Get
+            Return _Ordem
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem, value)
+        End Set
+    End Property
+
+    Private _Imagem As Byte()
+    Public Property Imagem As Byte()
+        Get
+            Return _Imagem
+        End Get
+        Set(value As Byte())
+            SetProperty(_Imagem, value)
+        End Set
+    End Property
+
+    Private _Posicao As String
+    Public Property Posicao As String
+        Get
+            Return _Posicao
+        End Get
+        Set(value As String)
+            SetProperty(_Posicao, value)
+        End Set
+    End Property
+
+End Class

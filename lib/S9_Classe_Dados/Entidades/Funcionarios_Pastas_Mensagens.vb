@@ -1,0 +1,59 @@
+Imports JaltaRio_Classe_Dados
+
+''' <summary>
+''' Row of the table Funcionarios_Pastas_Mensagens.
+''' </summary>
+Public Class Funcionarios_Pastas_Mensagens
+    Inherits BindableBase
+
+    Private _Ordem As Integer
+    Public Property Ordem As Integer
+        Get
+            Return _Ordem
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem, value)
+        End Set
+    End Property
+
+    Private _Nome As String
+    Public Property Nome As String
+        Get
+            Return _Nome
+        End Get
+        Set(value As String)
+            SetProperty(_Nome, value)
+        End Set
+    End Property
+
+    Private _Pasta_Mae As String
+    Public Property Pasta_Mae As String
+        Get
+            Return _Pasta_Mae
+        End Get
+        Set(value As String)
+            SetProperty(_Pasta_Mae, value)
+        End Set
+    End Property
+
+    Private _Sub_Pastas As String
+    Public Property Sub_Pastas As String
+        Get
+            Return _Sub_Pastas
+        End Get
+        Set(value As String)
+            SetProperty(_Sub_Pastas, value)
+        End Set
+    End Property
+
+    Private _Total As Decimal
+    Public Property Total As Decimal
+        Get
+            Return _Total
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Total, value)
+        End Set
+    End Property
+
+End Class

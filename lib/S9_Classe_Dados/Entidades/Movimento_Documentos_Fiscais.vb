@@ -1,0 +1,89 @@
+Imports JaltaRio_Classe_Dados
+
+''' <summary>
+''' Row of the table Movimento_Documentos_Fiscais.
+''' </summary>
+Public Class Movimento_Documentos_Fiscais
+    Inherits BindableBase
+
+    Private _Ordem As Integer
+    Public Property Ordem As Integer
+        Get
+            Return _Ordem
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem, value)
+        End Set
+    End Property
+
+    Private _Data_Emissao As Date?
+    Public Property Data_Emissao As Date?
+        Get
+            Return _Data_Emissao
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data_Emissao, value)
+        End Set
+    End Property
+
+    Private _Descricao_Modelo_Fiscal As String
+    Public Property Descricao_Modelo_Fiscal As String
+        Get
+            Return _Descricao_Modelo_Fiscal
+        End Get
+        Set(value As String)
+            SetProperty(_Descricao_Modelo_Fiscal, value)
+        End Set
+    End Property
+
+    Private _Exportada As String
+    Public Property Exportada As String
+        Get
+            Return _Exportada
+        End Get
+        Set(value As String)
+            SetProperty(_Exportada, value)
+        End Set
+    End Property
+
+    Private _Linha_Banco_Dados As String
+    Public Property Linha_Banco_Dados As String
+        Get
+            Return _Linha_Banco_Dados
+        End Get
+        Set(value As String)
+            SetProperty(_Linha_Banco_Dados, value)
+        End Set
+    End Property
+
+    Private _Modelo As String
+    Public Property Modelo As String
+        Get
+            Return _Modelo
+        End Get
+        Set(value As String)
+            SetProperty(_Modelo, value)
+        End Set
+    End Property
+
+    Private _Numero As String
+    Public Property Numero As String
+        Get
+            Return _Numero
+        End Get
+        Set(value As String)
+            SetProperty(_Numero, value)
+        End Set
+    End Property
+
+    Private _Protocolo_Autorizacao As String
+    Public Property Protocolo_Autorizacao As String
+        Get
+            Return _Protocolo_Autorizacao
+        End Get
+        Set(value As String)
+            SetProperty(_Protocolo_Autorizacao, value)
+        End Set
+    End Property
+
+End Class

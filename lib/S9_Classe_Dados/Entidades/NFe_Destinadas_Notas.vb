@@ -1,0 +1,59 @@
+Imports JaltaRio_Classe_Dados
+
+''' <summary>
+''' Row of the table NFe_Destinadas_Notas.
+''' </summary>
+Public Class NFe_Destinadas_Notas
+    Inherits BindableBase
+
+    Private _Ordem As Integer
+    Public Property Ordem As Integer
+        Get
+            Return _Ordem
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem, value)
+        End Set
+    End Property
+
+    Private _Codigo_Situacao_Manifestacao As String
+    Public Property Codigo_Situacao_Manifestacao As String
+        Get
+            Return _Codigo_Situacao_Manifestacao
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_Situacao_Manifestacao, value)
+        End Set
+    End Property
+
+    Private _Codigo_Situacao_NFe As String
+    Public Property Codigo_Situacao_NFe As String
+        Get
+            Return _Codigo_Situacao_NFe
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_Situacao_NFe, value)
+        End Set
+    End Property
+
+    Private _NFe_Zip As String
+    Public Property NFe_Zip As String
+        Get
+            Return _NFe_Zip
+        End Get
+        Set(value As String)
+            SetProperty(_NFe_Zip, value)
+        End Set
+    End Property
+
+    Private _Tem_NFe As Boolean
+    Public Property Tem_NFe As Boolean
+        Get
+            Return _Tem_NFe
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Tem_NFe, value)
+        End Set
+    End Property
+
+End Class

@@ -1,0 +1,59 @@
+Imports JaltaRio_Classe_Dados
+
+''' <summary>
+''' Row of the table Prod_Serv_FCIBase.
+''' </summary>
+Public Class Prod_Serv_FCIBase
+    Inherits BindableBase
+
+    Private _Ordem As Integer
+    Public Property Ordem As Integer
+        Get
+            Return _Ordem
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem, value)
+        End Set
+    End Property
+
+    Private _Controlador_Prod_Serv_FCI As Boolean
+    Public Property Controlador_Prod_Serv_FCI As Boolean
+        Get
+            Return _Controlador_Prod_Serv_FCI
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Controlador_Prod_Serv_FCI, value)
+        End Set
+    End Property
+
+    Private _Data_Validade_Lote As Date?
+    Public Property Data_Validade_Lote As Date?
+        Get
+            Return _Data_Validade_Lote
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data_Validade_Lote, value)
+        End Set
+    End Property
+
+    Private _Editando As String
+    Public Property Editando As String
+        Get
+            Return _Editando
+        End Get
+        Set(value As String)
+            SetProperty(_Editando, value)
+        End Set
+    End Property
+
+    Private _Tipo As String
+    Public Property Tipo As String
+        Get
+            Return _Tipo
+        End Get
+        Set(value As String)
+            SetProperty(_Tipo, value)
+        End Set
+    End Property
+
+End Class

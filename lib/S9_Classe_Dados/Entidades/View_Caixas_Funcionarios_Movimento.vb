@@ -1,0 +1,29 @@
+Imports JaltaRio_Classe_Dados
+
+''' <summary>
+''' Row of the table View_Caixas_Funcionarios_Movimento.
+''' </summary>
+Public Class View_Caixas_Funcionarios_Movimento
+    Inherits BindableBase
+
+    Private _Ordem As Integer
+    Public Property Ordem As Integer
+        Get
+            Return _Ordem
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem, value)
+        End Set
+    End Property
+
+    Private _Codigo_Funcionario As String
+    Public Property Codigo_Funcionario As String
+        Get
+            Return _Codigo_Funcionario
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_Funcionario, value)
+        End Set
+    End Property
+
+End Class

@@ -1,0 +1,119 @@
+Imports JaltaRio_Classe_Dados
+
+''' <summary>
+''' Row of the table View_Cli_For_Movimento.
+''' </summary>
+Public Class View_Cli_For_Movimento
+    Inherits BindableBase
+
+    Private _Ordem As Integer
+    Public Property Ordem As Integer
+        Get
+            Return _Ordem
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem, value)
+        End Set
+    End Property
+
+    Private _Apelido As String
+    Public Property Apelido As String
+        Get
+            Return _Apelido
+        End Get
+        Set(value As String)
+            SetProperty(_Apelido, value)
+        End Set
+    End Property
+
+    Private _Bloqueado As Boolean
+    Public Property Bloqueado As Boolean
+        Get
+            Return _Bloqueado
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Bloqueado, value)
+        End Set
+    End Property
+
+    Private _Codigo As String
+    Public Property Codigo As String
+        Get
+            Return _Codigo
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo, value)
+        End Set
+    End Property
+
+    Private _Nome As String
+    Public Property Nome As String
+        Get
+            Return _Nome
+        End Get
+        Set(value As String)
+            SetProperty(_Nome, value)
+        End Set
+    End Property
+
+    Private _Ordem_Filial As Integer
+    Public Property Ordem_Filial As Integer
+        Get
+            Return _Ordem_Filial
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Filial, value)
+        End Set
+    End Property
+
+    Private _Ordem_Operacao_Padrao_Entrada As Integer
+    Public Property Ordem_Operacao_Padrao_Entrada As Integer
+        Get
+            Return _Ordem_Operacao_Padrao_Entrada
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Operacao_Padrao_Entrada, value)
+        End Set
+    End Property
+
+    Private _Ordem_Operacao_Padrao_Saida As Integer
+    Public Property Ordem_Operacao_Padrao_Saida As Integer
+        Get
+            Return _Ordem_Operacao_Padrao_Saida
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Operacao_Padrao_Saida, value)
+        End Set
+    End Property
+
+    Private _Regime_Tributario As String
+    Public Property Regime_Tributario As String
+        Get
+            Return _Regime_Tributario
+        End Get
+        Set(value As String)
+            SetProperty(_Regime_Tributario, value)
+        End Set
+    End Property
+
+    Private _Somente_Filial As Boolean
+    Public Property Somente_Filial As Boolean
+        Get
+            Return _Somente_Filial
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Somente_Filial, value)
+        End Set
+    End Property
+
+    Private _Tipo As String
+    Public Property Tipo As String
+        Get
+            Return _Tipo
+        End Get
+        Set(value As String)
+            SetProperty(_Tipo, value)
+        End Set
+    End Property
+
+End Class

@@ -1,0 +1,119 @@
+Imports JaltaRio_Classe_Dados
+
+''' <summary>
+''' Row of the table View_Contagem_Estoque_Itens.
+''' </summary>
+Public Class View_Contagem_Estoque_Itens
+    Inherits BindableBase
+
+    Private _Ordem As Integer
+    Public Property Ordem As Integer
+        Get
+            Return _Ordem
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem, value)
+        End Set
+    End Property
+
+    Private _Corrigir As String
+    Public Property Corrigir As String
+        Get
+            Return _Corrigir
+        End Get
+        Set(value As String)
+            SetProperty(_Corrigir, value)
+        End Set
+    End Property
+
+    Private _DataContext As Date?
+    Public Property DataContext As Date?
+        Get
+            Return _DataContext
+        End Get
+        Set(value As Date?)
+            SetProperty(_DataContext, value)
+        End Set
+    End Property
+
+    Private _Diferenca As String
+    Public Property Diferenca As String
+        Get
+            Return _Diferenca
+        End Get
+        Set(value As String)
+            SetProperty(_Diferenca, value)
+        End Set
+    End Property
+
+    Private _NContagem_Estoque_Itens_Lotes As Decimal
+    Public Property NContagem_Estoque_Itens_Lotes As Decimal
+        Get
+            Return _NContagem_Estoque_Itens_Lotes
+        End Get
+        Set(value As Decimal)
+            SetProperty(_NContagem_Estoque_Itens_Lotes, value)
+        End Set
+    End Property
+
+    Private _NContagem_Estoque_Itens_Series As Decimal
+    Public Property NContagem_Estoque_Itens_Series As Decimal
+        Get
+            Return _NContagem_Estoque_Itens_Series
+        End Get
+        Set(value As Decimal)
+            SetProperty(_NContagem_Estoque_Itens_Series, value)
+        End Set
+    End Property
+
+    Private _Ordem_Prod_Serv As Integer?
+    Public Property Ordem_Prod_Serv As Integer?
+        Get
+            Return _Ordem_Prod_Serv
+        End Get
+        Set(value As Integer?)
+            SetProperty(_Ordem_Prod_Serv, value)
+        End Set
+    End Property
+
+    Private _Qtde_Digitada As Decimal
+    Public Property Qtde_Digitada As Decimal
+        Get
+            Return _Qtde_Digitada
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Qtde_Digitada, value)
+        End Set
+    End Property
+
+    Private _Qtde_Existente As Decimal
+    Public Property Qtde_Existente As Decimal
+        Get
+            Return _Qtde_Existente
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Qtde_Existente, value)
+        End Set
+    End Property
+
+    Private _Qtde_Fracionada_Casas_Decimais As Decimal
+    Public Property Qtde_Fracionada_Casas_Decimais As Decimal
+        Get
+            Return _Qtde_Fracionada_Casas_Decimais
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Qtde_Fracionada_Casas_Decimais, value)
+        End Set
+    End Property
+
+    Private _Quantidade_Lotes_Lancados As Decimal
+    Public Property Quantidade_Lotes_Lancados As Decimal
+        Get
+            Return _Quantidade_Lotes_Lancados
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Quantidade_Lotes_Lancados, value)
+        End Set
+    End Property
+
+End Class

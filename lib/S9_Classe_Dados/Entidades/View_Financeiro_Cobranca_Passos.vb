@@ -1,0 +1,139 @@
+Imports JaltaRio_Classe_Dados
+
+''' <summary>
+''' Row of the table View_Financeiro_Cobranca_Passos.
+''' </summary>
+Public Class View_Financeiro_Cobranca_Passos
+    Inherits BindableBase
+
+    Private _Ordem As Integer
+    Public Property Ordem As Integer
+        Get
+            Return _Ordem
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem, value)
+        End Set
+    End Property
+
+    Private _Data_Vencimento As Date?
+    Public Property Data_Vencimento As Date?
+        Get
+            Return _Data_Vencimento
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data_Vencimento, value)
+        End Set
+    End Property
+
+    Private _Descricao As String
+    Public Property Descricao As String
+        Get
+            Return _Descricao
+        End Get
+        Set(value As String)
+            SetProperty(_Descricao, value)
+        End Set
+    End Property
+
+    Private _ID As Integer
+    Public Property ID As Integer
+        Get
+            Return _ID
+        End Get
+        Set(value As Integer)
+            SetProperty(_ID, value)
+        End Set
+    End Property
+
+    Private _Nome_Cliente As String
+    Public Property Nome_Cliente As String
+        Get
+            Return _Nome_Cliente
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Cliente, value)
+        End Set
+    End Property
+
+    Private _Ordem_Cli_For As Integer
+    Public Property Ordem_Cli_For As Integer
+        Get
+            Return _Ordem_Cli_For
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Cli_For, value)
+        End Set
+    End Property
+
+    Private _Ordem_Conta As Integer
+    Public Property Ordem_Conta As Integer
+        Get
+            Return _Ordem_Conta
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Conta, value)
+        End Set
+    End Property
+
+    Private _Ordem_Conta_Pagar As Integer
+    Public Property Ordem_Conta_Pagar As Integer
+        Get
+            Return _Ordem_Conta_Pagar
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Conta_Pagar, value)
+        End Set
+    End Property
+
+    Private _Ordem_Filial_Conta_Pagar As Integer
+    Public Property Ordem_Filial_Conta_Pagar As Integer
+        Get
+            Return _Ordem_Filial_Conta_Pagar
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Filial_Conta_Pagar, value)
+        End Set
+    End Property
+
+    Private _Passo_Passos_Cobranca As String
+    Public Property Passo_Passos_Cobranca As String
+        Get
+            Return _Passo_Passos_Cobranca
+        End Get
+        Set(value As String)
+            SetProperty(_Passo_Passos_Cobranca, value)
+        End Set
+    End Property
+
+    Private _Tela_Origem As String
+    Public Property Tela_Origem As String
+        Get
+            Return _Tela_Origem
+        End Get
+        Set(value As String)
+            SetProperty(_Tela_Origem, value)
+        End Set
+    End Property
+
+    Private _Tipo_Conta_Pagar As String
+    Public Property Tipo_Conta_Pagar As String
+        Get
+            Return _Tipo_Conta_Pagar
+        End Get
+        Set(value As String)
+            SetProperty(_Tipo_Conta_Pagar, value)
+        End Set
+    End Property
+
+    Private _Valor_Base As Decimal
+    Public Property Valor_Base As Decimal
+        Get
+            Return _Valor_Base
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Valor_Base, value)
+        End Set
+    End Property
+
+End Class

@@ -1,0 +1,29 @@
+Imports JaltaRio_Classe_Dados
+
+''' <summary>
+''' Row of the table View_Plano_Contas3.
+''' </summary>
+Public Class View_Plano_Contas3
+    Inherits BindableBase
+
+    Private _Ordem As Integer
+    Public Property Ordem As Integer
+        Get
+            Return _Ordem
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem, value)
+        End Set
+    End Property
+
+    Private _Rec_Desp As String
+    Public Property Rec_Desp As String
+        Get
+            Return _Rec_Desp
+        End Get
+        Set(value As String)
+            SetProperty(_Rec_Desp, value)
+        End Set
+    End Property
+
+End Class

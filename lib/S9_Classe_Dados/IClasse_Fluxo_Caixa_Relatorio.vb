@@ -1,0 +1,14 @@
+''' <summary>
+''' The data class of the future cash-flow report.
+''' </summary>
+Public Interface IClasse_Fluxo_Caixa_Relatorio
+
+    ''' <summary>The branch chosen for the report (a sub-table detail of the screen).</summary>
+    ReadOnly Property Detalhe_Filial As Object
+
+    ''' <summary>Reads the balances; Pesquisa_Concluida follows, with the error if any.</summary>
+    Sub Pesquisa_Saldo()
+
+    Event Pesquisa_Concluida(ex As Exception)
+
+End Interface

@@ -1,0 +1,109 @@
+Imports System.Data.Common
+Imports System.Data.Entity
+Imports System.Data.Entity.ModelConfiguration.Conventions
+Imports JaltaRio_Classe_Dados
+
+''' <summary>
+''' The Entity Framework context of the database: every entity of this library is a table of
+''' the same name whose key is Ordem. Open it with Conectar.
+''' </summary>
+Partial Public Class S9DbContext
+    Inherits DbContext
+
+    ''' <summary>
+    ''' Which data a search reads (the searches of the basic tables take it as a setting). The
+    ''' two Linq_Select values are added to another one to choose how the search projects its
+    ''' fields.
+    ''' </summary>
+    <Flags>
+    Public Enum Modelo_Base
+        Principal = 0
+        Padrao = 1
+        Geral = 2
+        Basicos = 4
+        Enterprise = 8
+        Ficha_Funcionario = 16
+        S9_Cidades = 32
+        S9_OPERACAO = 64
+        Sqlite = 128
+        TRES = 256
+        Campos_Validos_Linq_Select = 512
+        Ignorar_Validos_Linq_Select = 1024
+    End Enum
+
+    ' Connections whose database was already checked (and created when missing) in this run.
+    Private Shared ReadOnly _Bases_Verificadas As New HashSet(Of String)
+
+    Shared Sub New()
+        ' The schema is created by Conectar (Criar_Base), never by a first query.
+        Database.SetInitializer(Of S9DbContext)(Nothing)
+    End Sub
+
+    Public Sub New(Conexao As String)
+        MyBase.New(New SqlClient.SqlConnection(Conexao), True)
+    End Sub
+
+    Public Sub New(Conexao As DbConnection, Dono_Da_Conexao As Boolean)
+        MyBase.New(Conexao, Dono_Da_Conexao)
+    End Sub
+
+    ''' <summary>The file of identification passed to Conectar.</summary>
+    Public Property Caminho_ArqID As String
+
+    ''' <summary>The data this context was opened for (Conectar).</summary>
+    Public Property Modelo As Modelo_Base
+
+    Public Overridable Property Movimento_Ordem_Servico_Detalhe As DbSet(Of Movimento_Ordem_Servico_Detalhe)
+
+    ''' <summary>
+    ''' Opens a context on the connection string. With Criar_Base, a database that does not exist
+    ''' yet is created with the tables of the model (checked once per connection in a run).
+    ''' </summary>
+    Public Shared Function Conectar(Conexao As String, Caminho_ArqID As String, Optional Criar_Base As Boolean = True, Optional Modelo As Modelo_Base = Modelo_Base.Principal) As S9DbContext
+        If String.IsNullOrWhiteSpace(Conexao) Then Throw New ArgumentException("Nenhuma conexão com o banco de dados foi configurada.", NameOf(Conexao))
+        Dim Contexto As New S9DbContext(Conexao) With {.Caminho_ArqID = Caminho_ArqID, .Modelo = Modelo}
+        If Criar_Base Then Contexto.Verificar_Base(Conexao)
+        Return Contexto
+    End Function
+
+    ''' <summary>
+    ''' Opens a context on a connection the caller made; the context closes it when disposed.
+    ''' </summary>
+    Public Shared Function Conectar(Conexao As DbConnection, Caminho_ArqID As String) As S9DbContext
+        Return New S9DbContext(Conexao, True) With {.Caminho_ArqID = Caminho_ArqID}
+    End Function
+
+    Private Sub Verificar_Base(Conexao As String)
+        SyncLock _Bases_Verificadas
+            If _Bases_Verificadas.Contains(Conexao) Then Exit Sub
+            Database.CreateIfNotExists()
+            _Bases_Verificadas.Add(Conexao)
+        End SyncLock
+    End Sub
+
+    ''' <summary>The date and time of the database server.</summary>
+    Public Function MSSQL_GetDate() As Date
+        Return Database.SqlQuery(Of Date)("SELECT GETDATE()").Single()
+    End Function
+
+    ''' <summary>
+    ''' The entities of this library: the classes that derive from BindableBase directly.
+    ''' </summary>
+    Public Shared Function Tipos_Entidades() As IEnumerable(Of Type)
+        Return From Tipo In GetType(S9DbContext).Assembly.GetTypes()
+               Where Tipo.IsClass AndAlso Not Tipo.IsAbstract AndAlso Not Tipo.IsGenericType AndAlso Not Tipo.IsNested _
+                     AndAlso Tipo.BaseType Is GetType(BindableBase) AndAlso Tipo.GetProperty("Ordem") IsNot Nothing
+    End Function
+
+    Protected Overrides Sub OnModelCreating(Modelo As DbModelBuilder)
+        ' Tables are named exactly as the classes.
+        Modelo.Conventions.Remove(Of PluralizingTableNameConvention)()
+        For Each Tipo In Tipos_Entidades()
+            Modelo.RegisterEntityType(Tipo)
+        Next
+        Modelo.Types().Configure(Sub(Tabela) Tabela.HasKey("Ordem"))
+        ' datetime2 holds every Date value, the empty one included.
+        Modelo.Properties(Of DateTime)().Configure(Sub(Campo) Campo.HasColumnType("datetime2"))
+    End Sub
+
+End Class
