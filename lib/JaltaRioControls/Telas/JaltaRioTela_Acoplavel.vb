@@ -196,6 +196,24 @@ Public Class JaltaRioTela_Acoplavel
         End Set
     End Property
 
+    Private _Tela_Pai As Object
+
+    ''' <summary>The screen this one was opened from or is shown inside (set, or else the nearest enclosing screen).</summary>
+    Public Property Tela_Pai As Object
+        Get
+            If _Tela_Pai IsNot Nothing Then Return _Tela_Pai
+            Dim Elemento As DependencyObject = VisualTreeHelper.GetParent(Me)
+            Do While Elemento IsNot Nothing
+                If TypeOf Elemento Is JaltaRioTela_Acoplavel Then Return Elemento
+                Elemento = VisualTreeHelper.GetParent(Elemento)
+            Loop
+            Return Nothing
+        End Get
+        Set(value As Object)
+            _Tela_Pai = value
+        End Set
+    End Property
+
     ''' <summary>True when the menu must not offer to go back to Item_Anterior while the screen is open.</summary>
     Public Property Nao_Exibir_Voltar As Boolean
         Get
