@@ -1314,14 +1314,37 @@ Public Class JaltaRioDataGrid
 
     Private Sub Colunas_Da_Grade_Alteradas(sender As Object, e As NotifyCollectionChangedEventArgs)
         If e.NewItems Is Nothing Then Exit Sub
-        For Each Coluna In e.NewItems.OfType(Of JaltaRioDataGridColumn)()
-            Coluna.Ao_Entrar_Na_Grade(Me)
+        For Each Coluna In e.NewItems.OfType(Of DataGridColumn)()
+            Preparar_Coluna(Coluna)
         Next
     End Sub
 
+    Private Sub Preparar_Coluna(Coluna As DataGridColumn)
+        Coluna.HeaderStyle = Estilo_Do_Cabecalho(Coluna.HeaderStyle)
+        If TypeOf Coluna Is JaltaRioDataGridColumn Then DirectCast(Coluna, JaltaRioDataGridColumn).Ao_Entrar_Na_Grade(Me)
+    End Sub
+
+    ''' <summary>
+    ''' A header style written for JaltaRioDataGridColumnHeader is given to the grid's headers with the same setters and
+    ''' triggers, since a style only applies to the type it names or to types derived from it.
+    ''' </summary>
+    Private Shared Function Estilo_Do_Cabecalho(Estilo As Style) As Style
+        If Estilo Is Nothing OrElse Estilo.TargetType Is Nothing OrElse Not GetType(JaltaRioDataGridColumnHeader).IsAssignableFrom(Estilo.TargetType) Then Return Estilo
+        Dim Base = Estilo.BasedOn
+        If Base IsNot Nothing AndAlso Base.TargetType IsNot Nothing AndAlso Not Base.TargetType.IsAssignableFrom(GetType(DataGridColumnHeader)) Then Base = Estilo_Do_Cabecalho(Base)
+        Dim Convertido As New Style(GetType(DataGridColumnHeader), Base) With {.Resources = Estilo.Resources}
+        For Each Ajuste In Estilo.Setters
+            Convertido.Setters.Add(Ajuste)
+        Next
+        For Each Gatilho In Estilo.Triggers
+            Convertido.Triggers.Add(Gatilho)
+        Next
+        Return Convertido
+    End Function
+
     Private Sub Grade_Carregada(sender As Object, e As RoutedEventArgs)
-        For Each Coluna In Columns.OfType(Of JaltaRioDataGridColumn)()
-            Coluna.Ao_Entrar_Na_Grade(Me)
+        For Each Coluna In Columns
+            Preparar_Coluna(Coluna)
         Next
         Aplicar_Proporcoes()
         Atualizar_Rodape()
@@ -1371,6 +1394,17 @@ Public Class JaltaRioDataGrid
 #End Region
 
 #Region "Sorting, selection, editing"
+
+    ''' <summary>Rows without a template of the screen's own get the one whose cells are JaltaRioDataGridCell.</summary>
+    Protected Overrides Sub PrepareContainerForItemOverride(element As DependencyObject, item As Object)
+        MyBase.PrepareContainerForItemOverride(element, item)
+        Dim Linha = TryCast(element, DataGridRow)
+        If Linha Is Nothing Then Exit Sub
+        Select Case DependencyPropertyHelper.GetValueSource(Linha, Control.TemplateProperty).BaseValueSource
+            Case BaseValueSource.Default, BaseValueSource.DefaultStyle, BaseValueSource.DefaultStyleTrigger
+                Linha.Template = JaltaRioDataGridCellsPresenter.Modelo_Linha
+        End Select
+    End Sub
 
     ''' <summary>After the sort, columns with a template per sort state take theirs, and Alterou_Ordenacao is raised.</summary>
     Protected Overrides Sub OnSorting(eventArgs As DataGridSortingEventArgs)

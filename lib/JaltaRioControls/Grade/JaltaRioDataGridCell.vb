@@ -76,11 +76,7 @@ Public Class JaltaRioDataGridCell
 
         Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.Convert
             If Anterior IsNot Nothing Then value = Anterior.Convert(value, targetType, Parametro, culture)
-            Return JaltaRio_Aplicar(value)
-        End Function
-
-        Private Function JaltaRio_Aplicar(Valor As Object) As String
-            Return JaltaRioDataGrid_Regras.Aplicar_Mascara(JaltaRioDataGrid_Regras.Texto_Celula(Valor), Mascara)
+            Return JaltaRioDataGrid_Regras.Aplicar_Mascara(JaltaRioDataGrid_Regras.Texto_Celula(value), Mascara)
         End Function
 
         Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.ConvertBack

@@ -734,7 +734,7 @@ Public Class JaltaRioDataGridColumn
         End Set
     End Property
 
-    Public Shared ReadOnly CellTemplateProperty As DependencyProperty = DependencyProperty.Register("CellTemplate", GetType(DataTemplate), GetType(JaltaRioDataGridColumn))
+    Public Shared ReadOnly CellTemplateProperty As DependencyProperty = DependencyProperty.Register("CellTemplate", GetType(DataTemplate), GetType(JaltaRioDataGridColumn), New PropertyMetadata(Nothing, AddressOf Propriedade_Alterada))
 
     Public Property CellTemplate As DataTemplate
         Get
@@ -745,7 +745,7 @@ Public Class JaltaRioDataGridColumn
         End Set
     End Property
 
-    Public Shared ReadOnly CellTemplateSelectorProperty As DependencyProperty = DependencyProperty.Register("CellTemplateSelector", GetType(DataTemplateSelector), GetType(JaltaRioDataGridColumn))
+    Public Shared ReadOnly CellTemplateSelectorProperty As DependencyProperty = DependencyProperty.Register("CellTemplateSelector", GetType(DataTemplateSelector), GetType(JaltaRioDataGridColumn), New PropertyMetadata(Nothing, AddressOf Propriedade_Alterada))
 
     Public Property CellTemplateSelector As DataTemplateSelector
         Get
@@ -1300,6 +1300,8 @@ Public Class JaltaRioDataGridColumn
                 If String.Equals(Valor, "Desativado", StringComparison.OrdinalIgnoreCase) Then CanUserSort = False
             Case "Style_IdealSoft"
                 CellStyle = Valor
+            Case "CellTemplate", "CellTemplateSelector"
+                NotifyPropertyChanged(Nome)
             Case "Tooltip_Texto", "Descricao_Suspensa_Coluna", "HeaderHorizontalAlignment"
                 Aplicar_Estilo_Cabecalho(Nothing)
         End Select
@@ -1458,6 +1460,16 @@ Public Class JaltaRioDataGridColumn
             Elemento.IsEnabled = False
         End If
         If Not TabStop Then Elemento.Focusable = False
+    End Sub
+
+    ''' <summary>A new cell template redraws the cells not being edited.</summary>
+    Protected Overrides Sub RefreshCellContent(element As FrameworkElement, propertyName As String)
+        Dim Celula = TryCast(element, DataGridCell)
+        If Celula IsNot Nothing AndAlso Not Celula.IsEditing AndAlso (propertyName = "CellTemplate" OrElse propertyName = "CellTemplateSelector") Then
+            Celula.Content = GenerateElement(Celula, Celula.DataContext)
+        Else
+            MyBase.RefreshCellContent(element, propertyName)
+        End If
     End Sub
 
     Protected Overrides Function GenerateEditingElement(cell As DataGridCell, dataItem As Object) As FrameworkElement

@@ -1,5 +1,3 @@
-Imports System.Windows.Controls.Primitives
-
 ''' <summary>
 ''' The scroll viewer of a grid's template (its PART_Scroll): MyVerticalScrollBar moves it to a vertical offset, so that
 ''' two grids can scroll together.
@@ -27,12 +25,6 @@ Public Class JaltaRioDataGridScrollViewer
         Public Sub New(Visor As ScrollViewer)
             Me.Visor = Visor
         End Sub
-
-        Public ReadOnly Property Barra As ScrollBar
-            Get
-                Return TryCast(Visor.Template?.FindName("PART_VerticalScrollBar", Visor), ScrollBar)
-            End Get
-        End Property
 
         Public Sub Seta_Valor_Offset_Vertical(Offset As Double)
             Visor.ScrollToVerticalOffset(Offset)
