@@ -483,14 +483,11 @@ Public Class JaltaRioSlider
         End Set
     End Property
 
-    Public Shared ReadOnly PagesProperty As DependencyProperty = DependencyProperty.Register("Pages", GetType(Object), GetType(JaltaRioSlider))
-    Public Property Pages As Object
+    ''' <summary>The tabs, when a screen lists them under Pages.</summary>
+    Public ReadOnly Property Pages As ItemCollection
         Get
-            Return GetValue(PagesProperty)
+            Return Items
         End Get
-        Set(value As Object)
-            SetValue(PagesProperty, value)
-        End Set
     End Property
 
 #End Region

@@ -1,5 +1,5 @@
 ''' <summary>
-''' A tab of a JaltaRioSlider. Its page is UserControl (or, given by type in UserControl_Type, created the first time
+''' A tab of a JaltaRioSlider. Its page is UserControl (or the element written inside it, or, given by type in UserControl_Type, created the first time
 ''' it is shown); its caption is Header, also settable as Titulo, Title, Caption, Text, TituloCabecalho or Cabecalho.
 ''' </summary>
 Public Class JaltaRioSliderItem
@@ -7,6 +7,7 @@ Public Class JaltaRioSliderItem
 
     ''' <summary>The page of the tab, created from its type when needed.</summary>
     Friend Function Pagina() As Object
+        If UserControl Is Nothing AndAlso TypeOf Content Is UIElement Then UserControl = Content
         If UserControl Is Nothing Then
             Dim Tipo = If(UserControl_Type, UserControlType)
             If Tipo IsNot Nothing Then UserControl = Activator.CreateInstance(Tipo)
@@ -16,6 +17,7 @@ Public Class JaltaRioSliderItem
 
     Friend Function E_Do_Tipo(Tipo As Type) As Boolean
         If UserControl IsNot Nothing Then Return Tipo.IsInstanceOfType(UserControl)
+        If TypeOf Content Is UIElement Then Return Tipo.IsInstanceOfType(Content)
         Dim Tipo_Pagina = If(UserControl_Type, UserControlType)
         Return Tipo_Pagina IsNot Nothing AndAlso Tipo.IsAssignableFrom(Tipo_Pagina)
     End Function
