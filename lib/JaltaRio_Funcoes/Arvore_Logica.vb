@@ -1,4 +1,3 @@
-Imports System.Runtime.CompilerServices
 Imports System.Windows
 
 ''' <summary>
@@ -9,7 +8,6 @@ Public Module Arvore_Logica
     ''' <summary>
     ''' The nearest logical ancestor of Elemento that is a T, or Padrao when there is none.
     ''' </summary>
-    <Extension()>
     Public Function Localiza_Logical_Parent(Of T As Class)(Elemento As DependencyObject, Optional Padrao As T = Nothing) As T
         If Elemento Is Nothing Then Return Padrao
         Dim Atual As DependencyObject = LogicalTreeHelper.GetParent(Elemento)

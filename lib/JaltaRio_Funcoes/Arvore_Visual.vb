@@ -1,4 +1,3 @@
-Imports System.Runtime.CompilerServices
 Imports System.Windows
 Imports System.Windows.Media
 
@@ -23,7 +22,6 @@ Public Module Arvore_Visual
     ''' <summary>
     ''' The nearest ancestor of Elemento that is a T, or Padrao when there is none.
     ''' </summary>
-    <Extension()>
     Public Function Localiza_Visual_Parent(Of T As Class)(Elemento As DependencyObject, Optional Padrao As T = Nothing) As T
         If Elemento Is Nothing Then Return Padrao
         Dim Atual As DependencyObject = Pai_Visual(Elemento)
@@ -52,7 +50,6 @@ Public Module Arvore_Visual
     ''' The first descendant of Elemento (breadth first) that is a T; with Somente_Visiveis, hidden
     ''' branches are not searched.
     ''' </summary>
-    <Extension()>
     Public Function Localiza_Visual_Child(Of T As Class)(Elemento As DependencyObject, Optional Somente_Visiveis As Boolean = False) As T
         If Elemento Is Nothing Then Return Nothing
         Dim Fila As New Queue(Of DependencyObject)(Filhos(Elemento))

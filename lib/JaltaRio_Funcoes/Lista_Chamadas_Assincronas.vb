@@ -11,6 +11,17 @@ Public Class Lista_Chamadas_Assincronas
     End Sub
 
     ''' <summary>
+    ''' A call that takes no arguments: the next one starts as soon as it returns.
+    ''' </summary>
+    Public Sub Adicionar(Chamada As Action)
+        If Chamada Is Nothing Then Exit Sub
+        _Chamadas.Add(Sub(e)
+                          Chamada()
+                          e.Chamar_Proxima()
+                      End Sub)
+    End Sub
+
+    ''' <summary>
     ''' Starts the first call.
     ''' </summary>
     Public Sub Executar()

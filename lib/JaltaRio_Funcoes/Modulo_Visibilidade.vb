@@ -1,16 +1,16 @@
 Imports System.Runtime.CompilerServices
 Imports System.Windows
+Imports System.Windows.Controls
 
 ''' <summary>
 ''' Sets an element's current visibility (the attached Visibilidade.Visibilidade_Atual) and so its
-''' Visibility.
+''' Visibility. Panels may also call it as their own method (Grid.SetVisibilidade_Atual(...)).
 ''' </summary>
 Public Module Modulo_Visibilidade
 
     ''' <summary>
     ''' Sets the element's current visibility; Concluido runs afterwards.
     ''' </summary>
-    <Extension()>
     Public Sub SetVisibilidade_Atual(Elemento As DependencyObject, Valor As Visibility, Optional Concluido As Action = Nothing)
         If Elemento Is Nothing Then Exit Sub
         Elemento.SetValue(Visibilidade.Visibilidade_AtualProperty, Valor)
@@ -22,9 +22,18 @@ Public Module Modulo_Visibilidade
     ''' <summary>
     ''' Shows the element (Visivel) or hides it as Oculto (Collapsed or Hidden).
     ''' </summary>
-    <Extension()>
     Public Sub SetVisibilidade_Atual(Elemento As DependencyObject, Visivel As Boolean, Optional Oculto As Visibility = Visibility.Collapsed, Optional Concluido As Action = Nothing)
         SetVisibilidade_Atual(Elemento, If(Visivel, Visibility.Visible, Oculto), Concluido)
+    End Sub
+
+    <Extension()>
+    Public Sub SetVisibilidade_Atual(Painel As Panel, Valor As Visibility, Optional Concluido As Action = Nothing)
+        SetVisibilidade_Atual(DirectCast(Painel, DependencyObject), Valor, Concluido)
+    End Sub
+
+    <Extension()>
+    Public Sub SetVisibilidade_Atual(Painel As Panel, Visivel As Boolean, Optional Oculto As Visibility = Visibility.Collapsed, Optional Concluido As Action = Nothing)
+        SetVisibilidade_Atual(DirectCast(Painel, DependencyObject), Visivel, Oculto, Concluido)
     End Sub
 
 End Module

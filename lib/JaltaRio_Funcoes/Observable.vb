@@ -15,6 +15,7 @@ Public Module Observable
     ''' <summary>
     ''' For untyped lists (e.g. SelectedItems): every item as a T.
     ''' </summary>
+    <Extension()>
     Public Function ToObservableCollection(Of T)(Lista As IEnumerable) As ObservableCollection(Of T)
         If Lista Is Nothing Then Return New ObservableCollection(Of T)
         Return New ObservableCollection(Of T)(Lista.Cast(Of T)())

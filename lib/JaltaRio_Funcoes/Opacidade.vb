@@ -1,5 +1,6 @@
 Imports System.Runtime.CompilerServices
 Imports System.Windows
+Imports System.Windows.Controls
 Imports System.Windows.Media.Animation
 
 ''' <summary>
@@ -9,7 +10,6 @@ Imports System.Windows.Media.Animation
 ''' </summary>
 Public Module Opacidade
 
-    <Extension()>
     Public Sub Animar_Opacidade(Elemento As UIElement, Optional De As Double = -1, Optional Para As Double = 1, Optional Tempo As Integer = 200, Optional Atraso As Integer = 0, Optional callback As Opacidade_CallBack = Nothing, Optional Alterar_Visibilidade As Boolean = False)
         If Elemento Is Nothing Then
             If callback IsNot Nothing Then callback()
@@ -32,6 +32,23 @@ Public Module Opacidade
                                        End Sub
         Elemento.Opacity = Inicio
         Elemento.BeginAnimation(UIElement.OpacityProperty, Animacao)
+    End Sub
+
+    ' Panels, borders and scroll viewers also call it as their own method; other elements call
+    ' the module (an unqualified call inside a screen keeps reaching the module).
+    <Extension()>
+    Public Sub Animar_Opacidade(Elemento As Panel, Optional De As Double = -1, Optional Para As Double = 1, Optional Tempo As Integer = 200, Optional Atraso As Integer = 0, Optional callback As Opacidade_CallBack = Nothing, Optional Alterar_Visibilidade As Boolean = False)
+        Animar_Opacidade(DirectCast(Elemento, UIElement), De, Para, Tempo, Atraso, callback, Alterar_Visibilidade)
+    End Sub
+
+    <Extension()>
+    Public Sub Animar_Opacidade(Elemento As Decorator, Optional De As Double = -1, Optional Para As Double = 1, Optional Tempo As Integer = 200, Optional Atraso As Integer = 0, Optional callback As Opacidade_CallBack = Nothing, Optional Alterar_Visibilidade As Boolean = False)
+        Animar_Opacidade(DirectCast(Elemento, UIElement), De, Para, Tempo, Atraso, callback, Alterar_Visibilidade)
+    End Sub
+
+    <Extension()>
+    Public Sub Animar_Opacidade(Elemento As ScrollViewer, Optional De As Double = -1, Optional Para As Double = 1, Optional Tempo As Integer = 200, Optional Atraso As Integer = 0, Optional callback As Opacidade_CallBack = Nothing, Optional Alterar_Visibilidade As Boolean = False)
+        Animar_Opacidade(DirectCast(Elemento, UIElement), De, Para, Tempo, Atraso, callback, Alterar_Visibilidade)
     End Sub
 
 End Module
