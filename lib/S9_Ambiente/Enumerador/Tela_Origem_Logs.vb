@@ -195,6 +195,7 @@ Namespace Enumerador
         Metas_de_Vendas
         Cidades
         MalaDireta
+        Movimento_Ordem_Servico_Lancamento_Configuracoes
     End Enum
 
 End Namespace

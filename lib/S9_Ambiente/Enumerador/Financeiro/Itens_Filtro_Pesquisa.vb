@@ -72,6 +72,7 @@ Namespace Enumerador.Financeiro
         Data_Vencimento
         Datas_Saida
         Exibir_Fornecedor_Custodiado
+        Valor
     End Enum
 
 End Namespace

@@ -154,6 +154,7 @@ Namespace Enumerador.Financeiro
         Credito_Debito_Devolucao
         Credito_Debito
         Tela_Financeiro
+        Valor
     End Enum
 
 End Namespace

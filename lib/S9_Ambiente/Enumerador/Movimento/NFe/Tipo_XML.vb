@@ -4,6 +4,10 @@ Namespace Enumerador.Movimento.NFe
         Distribuicao
         Suporte
         Distribuicao_Cancelamento
+        XML_Suporte
+        XML_Distribuicao
+        XML_Distribuicao_Cancelamento
+        XML_Distribuicao_Carta_Correcao
     End Enum
 
 End Namespace

@@ -1,7 +1,0 @@
-Namespace Enumerador
-
-    Public Enum Sync
-        Modulos_Sync
-    End Enum
-
-End Namespace
