@@ -596,7 +596,7 @@ Public Class JaltaRioDataGrid
         End Set
     End Property
 
-    Public Shared ReadOnly Lista_FiltradaProperty As DependencyProperty = DependencyProperty.Register("Lista_Filtrada", GetType(Object), GetType(JaltaRioDataGrid), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault))
+    Public Shared ReadOnly Lista_FiltradaProperty As DependencyProperty = DependencyProperty.Register("Lista_Filtrada", GetType(Object), GetType(JaltaRioDataGrid), New PropertyMetadata(Nothing, AddressOf Propriedade_Alterada))
 
     Public Property Lista_Filtrada As Object
         Get
@@ -1213,8 +1213,8 @@ Public Class JaltaRioDataGrid
         Select Case Nome
             Case "Somente_Leitura", "SomenteLeitura", "JaltaRioIsReadOnly", "ReadOnly"
                 IsReadOnly = CBool(Valor)
-            Case "ItensSource", "Source_Binding", "ItemsSource_Tipado"
-                ItemsSource = Valor
+            Case "ItensSource", "Source_Binding", "ItemsSource_Tipado", "Lista_Filtrada"
+                ItemsSource = TryCast(Valor, IEnumerable)
             Case "Selected_Item", "SelectedItemBinding", "Linha", "Linha_Clicada", "Selected_Item_Propriedade"
                 If Not _Sincronizando Then SelectedItem = Valor
             Case "AutoCreateColumns", "Auto_Col"
@@ -1419,11 +1419,33 @@ Public Class JaltaRioDataGrid
         [RaiseEvent](New Alterou_OrdenacaoEventArgs(Alterou_OrdenacaoEvent, Me, eventArgs.Column, eventArgs.Column.SortMemberPath))
     End Sub
 
+    Private _Previa_Aceita As Object
+
+    ''' <summary>A click on another row asks PreviewSelecionChanged before the row is selected; Cancelar keeps the click from selecting it.</summary>
+    Protected Overrides Sub OnPreviewMouseLeftButtonDown(e As MouseButtonEventArgs)
+        Dim Linha = Procurar_Ascendente(Of DataGridRow)(TryCast(e.OriginalSource, DependencyObject))
+        If Linha IsNot Nothing AndAlso Linha.Item IsNot CollectionView.NewItemPlaceholder AndAlso Not Object.Equals(Linha.Item, SelectedItem) Then
+            Dim Pergunta As New PreviewSelectionChangedEventArgs With {.Nova_Selecao = Linha.Item}
+            RaiseEvent PreviewSelecionChanged(Me, Pergunta)
+            If Pergunta.Cancelar Then
+                e.Handled = True
+                Exit Sub
+            End If
+            _Previa_Aceita = Linha.Item
+        End If
+        MyBase.OnPreviewMouseLeftButtonDown(e)
+    End Sub
+
+    ''' <summary>
+    ''' A selection the user makes from the keyboard is asked too, once made; Cancelar brings back the row selected before.
+    ''' The rows selected by the program are not asked.
+    ''' </summary>
     Protected Overrides Sub OnSelectionChanged(e As SelectionChangedEventArgs)
-        If Not _Revertendo_Selecao AndAlso e.AddedItems.Count > 0 Then
+        If Not _Revertendo_Selecao AndAlso e.AddedItems.Count > 0 AndAlso IsKeyboardFocusWithin AndAlso Not Object.Equals(e.AddedItems(0), _Previa_Aceita) Then
             Dim Pergunta As New PreviewSelectionChangedEventArgs With {.Nova_Selecao = e.AddedItems(0)}
             RaiseEvent PreviewSelecionChanged(Me, Pergunta)
             If Pergunta.Cancelar Then
+                MyBase.OnSelectionChanged(e)
                 _Revertendo_Selecao = True
                 Try
                     SelectedItem = If(e.RemovedItems.Count > 0, e.RemovedItems(0), Nothing)
@@ -1433,6 +1455,7 @@ Public Class JaltaRioDataGrid
                 Exit Sub
             End If
         End If
+        _Previa_Aceita = Nothing
 
         MyBase.OnSelectionChanged(e)
 
@@ -1452,6 +1475,8 @@ Public Class JaltaRioDataGrid
         Dim Anterior = SelectedItem
         MyBase.OnItemsSourceChanged(oldValue, newValue)
         _Filtros.Clear()
+        _Filtro_Da_Grade = Nothing
+        _Filtro_Da_Tela = Nothing
         If ManterSelecao AndAlso Anterior IsNot Nothing AndAlso newValue IsNot Nothing AndAlso newValue.Cast(Of Object).Contains(Anterior) Then SelectedItem = Anterior
         Atualizar_Rodape()
     End Sub
@@ -1567,15 +1592,22 @@ Public Class JaltaRioDataGrid
         Aplicar_Filtros()
     End Sub
 
+    Private _Filtro_Da_Tela As Predicate(Of Object)
+    Private _Filtro_Da_Grade As Predicate(Of Object)
+
+    ''' <summary>The column filters join the filter the screen may have put on the rows; without column filters that one stays alone.</summary>
     Private Sub Aplicar_Filtros()
         If Not Items.CanFilter Then Exit Sub
+        If Items.Filter IsNot _Filtro_Da_Grade Then _Filtro_Da_Tela = Items.Filter
         Dim Pares = (From Filtro In _Filtros Select New KeyValuePair(Of String, String)(Caminho_Filtro(Filtro.Key), Filtro.Value)).ToList()
         If Pares.Count = 0 Then
-            Items.Filter = Nothing
+            _Filtro_Da_Grade = Nothing
+            Items.Filter = _Filtro_Da_Tela
         Else
-            Items.Filter = Function(Item) JaltaRioDataGrid_Regras.Passa_Filtro(Item, Pares)
+            Dim Da_Tela = _Filtro_Da_Tela
+            _Filtro_Da_Grade = Function(Item) (Da_Tela Is Nothing OrElse Da_Tela(Item)) AndAlso JaltaRioDataGrid_Regras.Passa_Filtro(Item, Pares)
+            Items.Filter = _Filtro_Da_Grade
         End If
-        Lista_Filtrada = Items.Cast(Of Object)().Where(Function(I) I IsNot CollectionView.NewItemPlaceholder).ToList()
         Atualizar_Rodape()
     End Sub
 
