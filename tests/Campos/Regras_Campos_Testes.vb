@@ -59,4 +59,23 @@ Public Class Regras_Campos_Testes
         Assert.False(Regras_Validacao.Fora_Limites(5D, 0D, Nothing))
     End Sub
 
+    <Fact>
+    Public Sub Data_Completa_O_Que_Falta_Com_A_Referencia_E_Recusa_Data_Invalida()
+        Dim Hoje As New Date(2024, 3, 15)
+        Assert.Equal(New Date?(New Date(2024, 3, 5)), Regras_Data.Converter("5", Hoje, Brasil))
+        Assert.Equal(New Date?(New Date(2024, 12, 25)), Regras_Data.Converter("2512", Hoje, Brasil))
+        Assert.Equal(New Date?(New Date(2023, 2, 1)), Regras_Data.Converter("01/02/23", Hoje, Brasil))
+        Assert.Equal(New Date?(New Date(2020, 7, 9)), Regras_Data.Converter("09072020", Hoje, Brasil))
+        Assert.Null(Regras_Data.Converter("31/02/2024", Hoje, Brasil))
+        Assert.Null(Regras_Data.Converter("abc", Hoje, Brasil))
+        Assert.Equal("09/07/2020", Regras_Data.Formatar(New Date(2020, 7, 9), False, Brasil))
+    End Sub
+
+    <Fact>
+    Public Sub Hora_Le_O_Que_Se_Digita_E_Recusa_Hora_Fora_Do_Dia()
+        Assert.Equal(New TimeSpan?(New TimeSpan(8, 30, 0)), Regras_Data.Converter_Hora("0830"))
+        Assert.Equal(New TimeSpan?(New TimeSpan(14, 5, 0)), Regras_Data.Converter_Hora("14:05"))
+        Assert.Null(Regras_Data.Converter_Hora("25:00"))
+    End Sub
+
 End Class

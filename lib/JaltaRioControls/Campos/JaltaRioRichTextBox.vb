@@ -1,5 +1,162 @@
+Imports System.Collections.ObjectModel
+Imports System.IO
+Imports System.Windows.Markup
+
+''' <summary>
+''' Texto com formatação das telas. Document, DocumentoRTF e RTF ligam o conteúdo a um texto RTF (ou
+''' simples), Text ao texto simples; EditorHabilitado libera a edição; os TextoFluxo escritos dentro do
+''' controle no XAML montam o documento (textos de ajuda).
+''' </summary>
+<ContentProperty("Fluxo")>
 Public Class JaltaRioRichTextBox
     Inherits RichTextBox
+    Implements IJaltaRioControleBasico
+
+    Private _Atualizando As Boolean
+    Private ReadOnly _Fluxo As New ObservableCollection(Of TextoFluxo)
+
+    Public Sub New()
+        AddHandler _Fluxo.CollectionChanged, Sub() Montar_Fluxo()
+    End Sub
+
+    ''' <summary>Os trechos do texto de ajuda, na ordem do XAML.</summary>
+    Public ReadOnly Property Fluxo As ObservableCollection(Of TextoFluxo)
+        Get
+            Return _Fluxo
+        End Get
+    End Property
+
+    Private Sub Montar_Fluxo()
+        Dim Documento As New Documents.FlowDocument
+        For Each Trecho As TextoFluxo In _Fluxo
+            Documento.Blocks.Add(Trecho.Criar_Bloco())
+        Next
+        _Atualizando = True
+        Try
+            MyBase.Document = Documento
+        Finally
+            _Atualizando = False
+        End Try
+    End Sub
+
+    Public Shared Shadows ReadOnly DocumentProperty As DependencyProperty = DependencyProperty.Register("Document", GetType(Object), GetType(JaltaRioRichTextBox), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Conteudo_Mudou))
+    Public Shared ReadOnly DocumentoRTFProperty As DependencyProperty = DependencyProperty.Register("DocumentoRTF", GetType(String), GetType(JaltaRioRichTextBox), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Conteudo_Mudou))
+    Public Shared ReadOnly RTFProperty As DependencyProperty = DependencyProperty.Register("RTF", GetType(String), GetType(JaltaRioRichTextBox), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Conteudo_Mudou))
+    Public Shared ReadOnly TextProperty As DependencyProperty = DependencyProperty.Register("Text", GetType(String), GetType(JaltaRioRichTextBox), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Conteudo_Mudou))
+    Public Shared ReadOnly EditorHabilitadoProperty As DependencyProperty = DependencyProperty.Register("EditorHabilitado", GetType(Boolean), GetType(JaltaRioRichTextBox), New PropertyMetadata(True, AddressOf Editor_Mudou))
+
+    ''' <summary>O documento: um FlowDocument, ou o texto RTF (ou simples) que o preenche.</summary>
+    Public Shadows Property Document As Object
+        Get
+            Return GetValue(DocumentProperty)
+        End Get
+        Set(value As Object)
+            SetValue(DocumentProperty, value)
+        End Set
+    End Property
+
+    Public Property DocumentoRTF As String
+        Get
+            Return CStr(GetValue(DocumentoRTFProperty))
+        End Get
+        Set(value As String)
+            SetValue(DocumentoRTFProperty, value)
+        End Set
+    End Property
+
+    Public Property RTF As String
+        Get
+            Return CStr(GetValue(RTFProperty))
+        End Get
+        Set(value As String)
+            SetValue(RTFProperty, value)
+        End Set
+    End Property
+
+    ''' <summary>O conteúdo como texto simples.</summary>
+    Public Property Text As String
+        Get
+            Return CStr(GetValue(TextProperty))
+        End Get
+        Set(value As String)
+            SetValue(TextProperty, value)
+        End Set
+    End Property
+
+    Public Property EditorHabilitado As Boolean
+        Get
+            Return CBool(GetValue(EditorHabilitadoProperty))
+        End Get
+        Set(value As Boolean)
+            SetValue(EditorHabilitadoProperty, value)
+        End Set
+    End Property
+
+    Private Shared Sub Editor_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        CType(d, JaltaRioRichTextBox).IsReadOnly = Not CBool(e.NewValue)
+    End Sub
+
+    Private Shared Sub Conteudo_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim Caixa As JaltaRioRichTextBox = CType(d, JaltaRioRichTextBox)
+        If Caixa._Atualizando Then Return
+        Caixa._Atualizando = True
+        Try
+            If TypeOf e.NewValue Is Documents.FlowDocument Then
+                MyBase_Document(Caixa, CType(e.NewValue, Documents.FlowDocument))
+            ElseIf e.Property Is TextProperty Then
+                MyBase_Document(Caixa, Documento_Texto(CStr(e.NewValue)))
+            Else
+                MyBase_Document(Caixa, Documento_Rtf(If(e.NewValue Is Nothing, "", e.NewValue.ToString())))
+            End If
+        Finally
+            Caixa._Atualizando = False
+        End Try
+    End Sub
+
+    Private Shared Sub MyBase_Document(Caixa As RichTextBox, Documento As Documents.FlowDocument)
+        Caixa.Document = Documento
+    End Sub
+
+    Private Shared Function Documento_Texto(Texto As String) As Documents.FlowDocument
+        Dim Documento As New Documents.FlowDocument
+        For Each Linha As String In If(Texto, "").Replace(vbCrLf, vbLf).Split(ChrW(10))
+            Documento.Blocks.Add(New Documents.Paragraph(New Documents.Run(Linha)))
+        Next
+        Return Documento
+    End Function
+
+    Private Shared Function Documento_Rtf(Texto As String) As Documents.FlowDocument
+        If Not Texto.TrimStart().StartsWith("{\rtf") Then Return Documento_Texto(Texto)
+        Dim Documento As New Documents.FlowDocument
+        Dim Faixa As New Documents.TextRange(Documento.ContentStart, Documento.ContentEnd)
+        Using Fluxo As New MemoryStream(System.Text.Encoding.UTF8.GetBytes(Texto))
+            Faixa.Load(Fluxo, DataFormats.Rtf)
+        End Using
+        Return Documento
+    End Function
+
+    ''' <summary>O conteúdo em RTF.</summary>
+    Public Function Texto_Rtf() As String
+        Dim Faixa As New Documents.TextRange(MyBase.Document.ContentStart, MyBase.Document.ContentEnd)
+        Using Fluxo As New MemoryStream()
+            Faixa.Save(Fluxo, DataFormats.Rtf)
+            Return System.Text.Encoding.UTF8.GetString(Fluxo.ToArray())
+        End Using
+    End Function
+
+    Protected Overrides Sub OnTextChanged(e As TextChangedEventArgs)
+        MyBase.OnTextChanged(e)
+        If _Atualizando Then Return
+        _Atualizando = True
+        Try
+            If BindingOperations.IsDataBound(Me, TextProperty) Then SetCurrentValue(TextProperty, New Documents.TextRange(MyBase.Document.ContentStart, MyBase.Document.ContentEnd).Text.TrimEnd(ChrW(13), ChrW(10)))
+            If BindingOperations.IsDataBound(Me, RTFProperty) Then SetCurrentValue(RTFProperty, Texto_Rtf())
+            If BindingOperations.IsDataBound(Me, DocumentoRTFProperty) Then SetCurrentValue(DocumentoRTFProperty, Texto_Rtf())
+            If BindingOperations.IsDataBound(Me, DocumentProperty) AndAlso Not TypeOf Document Is Documents.FlowDocument Then SetCurrentValue(DocumentProperty, Texto_Rtf())
+        Finally
+            _Atualizando = False
+        End Try
+    End Sub
 
     #Region "Propriedades das telas"
     ' Valores que as telas definem no XAML; os estilos e modelos do controle os leem.
@@ -11,36 +168,6 @@ Public Class JaltaRioRichTextBox
         End Get
         Set(value As String)
             SetValue(TextWrappingProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly DocumentoRTFProperty As DependencyProperty = DependencyProperty.Register("DocumentoRTF", GetType(Object), GetType(JaltaRioRichTextBox))
-    Public Property DocumentoRTF As Object
-        Get
-            Return CType(GetValue(DocumentoRTFProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(DocumentoRTFProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly EditorHabilitadoProperty As DependencyProperty = DependencyProperty.Register("EditorHabilitado", GetType(Object), GetType(JaltaRioRichTextBox))
-    Public Property EditorHabilitado As Object
-        Get
-            Return CType(GetValue(EditorHabilitadoProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(EditorHabilitadoProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly TextProperty As DependencyProperty = DependencyProperty.Register("Text", GetType(Object), GetType(JaltaRioRichTextBox))
-    Public Property Text As Object
-        Get
-            Return CType(GetValue(TextProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(TextProperty, value)
         End Set
     End Property
 
@@ -81,16 +208,6 @@ Public Class JaltaRioRichTextBox
         End Get
         Set(value As String)
             SetValue(Mostrar_ClassesProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly RTFProperty As DependencyProperty = DependencyProperty.Register("RTF", GetType(Object), GetType(JaltaRioRichTextBox))
-    Public Property RTF As Object
-        Get
-            Return CType(GetValue(RTFProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(RTFProperty, value)
         End Set
     End Property
 

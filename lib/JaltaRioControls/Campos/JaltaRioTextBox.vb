@@ -262,6 +262,10 @@ Public Class JaltaRioTextBox
     End Sub
 
     Protected Overrides Sub OnPreviewTextInput(e As TextCompositionEventArgs)
+        If TypeOf Tipo Is Editores.Editor_Int32 AndAlso Not String.IsNullOrEmpty(e.Text) AndAlso Not e.Text.All(Function(c) Char.IsDigit(c)) Then
+            e.Handled = True
+            Return
+        End If
         If Not String.IsNullOrEmpty(e.Text) AndAlso Not String.IsNullOrEmpty(Mascara) Then
             Dim Atual As String = Text.Remove(SelectionStart, SelectionLength)
             For Each c As Char In e.Text
@@ -307,6 +311,7 @@ Public Class JaltaRioTextBox
                 Text = ""
             End If
         End If
+        If TypeOf Tipo Is Editores.Editor_Int32 Then Text = CType(Tipo, Editores.Editor_Int32).Formatar(Text)
         If (Campo_Obrigatorio OrElse Requerido) AndAlso String.IsNullOrWhiteSpace(Text) AndAlso Mensagem_Erro = "" Then
             Mensagem_Erro = Regras_Validacao.Mensagem_Campo_Obrigatorio(Titulo)
         End If
@@ -387,6 +392,47 @@ Public Class JaltaRioTextBox
             SetValue(Text_LabelProperty, value)
         End Set
     End Property
+
+#End Region
+
+#Region "Parâmetros e tipo"
+
+    Public Shared ReadOnly JaltaRioParametersProperty As DependencyProperty = DependencyProperty.Register("JaltaRioParameters", GetType(JaltaRioParameters), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, AddressOf Parametros_Mudou))
+    Public Shared ReadOnly TipoProperty As DependencyProperty = DependencyProperty.Register("Tipo", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing))
+    Public Shared ReadOnly Label_SuperiorProperty As DependencyProperty = DependencyProperty.RegisterAttached("Label_Superior", GetType(String), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing))
+
+    ''' <summary>Rótulo e lupa do campo dados num só elemento.</summary>
+    Public Property JaltaRioParameters As JaltaRioParameters
+        Get
+            Return CType(GetValue(JaltaRioParametersProperty), JaltaRioParameters)
+        End Get
+        Set(value As JaltaRioParameters)
+            SetValue(JaltaRioParametersProperty, value)
+        End Set
+    End Property
+
+    Private Shared Sub Parametros_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim Parametros As JaltaRioParameters = CType(e.NewValue, JaltaRioParameters)
+        If Parametros IsNot Nothing Then Parametros.Aplicar(CType(d, JaltaRioTextBox))
+    End Sub
+
+    ''' <summary>Tipo de conteúdo do campo: um nome ("Numerico" ...) ou um editor (Editores.Editor_Int32).</summary>
+    Public Property Tipo As Object
+        Get
+            Return GetValue(TipoProperty)
+        End Get
+        Set(value As Object)
+            SetValue(TipoProperty, value)
+        End Set
+    End Property
+
+    ''' <summary>Rótulo pequeno que o modelo mostra acima do campo.</summary>
+    Public Shared Function GetLabel_Superior(Elemento As DependencyObject) As String
+        Return CStr(Elemento.GetValue(Label_SuperiorProperty))
+    End Function
+    Public Shared Sub SetLabel_Superior(Elemento As DependencyObject, Valor As String)
+        Elemento.SetValue(Label_SuperiorProperty, Valor)
+    End Sub
 
 #End Region
 
@@ -1580,16 +1626,6 @@ Public Class JaltaRioTextBox
         End Get
         Set(value As Boolean)
             SetValue(Manter_Foco_Apos_BuscaProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly TipoProperty As DependencyProperty = DependencyProperty.Register("Tipo", GetType(Object), GetType(JaltaRioTextBox))
-    Public Property Tipo As Object
-        Get
-            Return CType(GetValue(TipoProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(TipoProperty, value)
         End Set
     End Property
 
@@ -5660,16 +5696,6 @@ Public Class JaltaRioTextBox
         End Get
         Set(value As Object)
             SetValue(RelacionadoProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly JaltaRioParametersProperty As DependencyProperty = DependencyProperty.Register("JaltaRioParameters", GetType(Object), GetType(JaltaRioTextBox))
-    Public Property JaltaRioParameters As Object
-        Get
-            Return CType(GetValue(JaltaRioParametersProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(JaltaRioParametersProperty, value)
         End Set
     End Property
 

@@ -1,5 +1,17 @@
+''' <summary>Item de menu em balão; Text é o título do item.</summary>
 Public Class MenuBalloonItem
     Inherits MenuItem
+
+    Public Shared ReadOnly TextProperty As DependencyProperty = DependencyProperty.Register("Text", GetType(String), GetType(MenuBalloonItem), New PropertyMetadata(Nothing, Sub(d, e) CType(d, MenuItem).Header = e.NewValue))
+
+    Public Property Text As String
+        Get
+            Return CStr(GetValue(TextProperty))
+        End Get
+        Set(value As String)
+            SetValue(TextProperty, value)
+        End Set
+    End Property
 
     #Region "Propriedades das telas"
     ' Valores que as telas definem no XAML; os estilos e modelos do controle os leem.
@@ -21,16 +33,6 @@ Public Class MenuBalloonItem
         End Get
         Set(value As String)
             SetValue(TipoImagemProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly TextProperty As DependencyProperty = DependencyProperty.Register("Text", GetType(String), GetType(MenuBalloonItem))
-    Public Property Text As String
-        Get
-            Return CType(GetValue(TextProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(TextProperty, value)
         End Set
     End Property
     #End Region
