@@ -21,6 +21,9 @@ Public Class Dialogo_Modal
     ''' <summary>Text of the button chosen.</summary>
     Public Property Botao_Selecionado As String = ""
 
+    ''' <summary>Long messages scroll inside the window instead of growing it.</summary>
+    Public Property Com_Rolagem As Boolean
+
     Public Sub New()
         WindowStyle = WindowStyle.ToolWindow
         ResizeMode = ResizeMode.NoResize
@@ -63,8 +66,14 @@ Public Class Dialogo_Modal
             Painel_Botoes.Children.Add(B)
         Next
         Corpo.Children.Add(Painel_Botoes)
-        Corpo.Children.Add(New TextBlock With {.Text = Texto, .TextWrapping = TextWrapping.Wrap, .TextAlignment = TextAlignment.Center,
-                                               .VerticalAlignment = VerticalAlignment.Center})
+        Dim Mensagem As New TextBlock With {.Text = Texto, .TextWrapping = TextWrapping.Wrap, .TextAlignment = TextAlignment.Center,
+                                            .VerticalAlignment = VerticalAlignment.Center}
+        If Com_Rolagem Then
+            Corpo.Children.Add(New ScrollViewer With {.Content = Mensagem, .MaxHeight = 360, .Focusable = False,
+                                                      .VerticalScrollBarVisibility = ScrollBarVisibility.Auto})
+        Else
+            Corpo.Children.Add(Mensagem)
+        End If
         Content = Corpo
         If Inicial IsNot Nothing Then Inicial.Focus()
     End Sub
@@ -79,11 +88,23 @@ Public Class Dialogo_Modal
                                    Optional Somente_Exibir As Object = Nothing, Optional Estilo_Botoes As Object = Nothing,
                                    Optional Estilos_Botao As Object = Nothing, Optional Botao_Cancelar As Object = Nothing,
                                    Optional Padrao_e_Canto As Object = Nothing) As String
-        Dim Janela As New Dialogo_Modal With {
-            .Title = Titulo,
-            .Texto = If(String.IsNullOrEmpty(Mensagem), If(Texto, ""), Mensagem),
-            .Textos_Botoes = Dialogo.Textos_Dos_Botoes(Botoes, Botoes_CollView, Botao_Exibir, Somente_Exibir),
-            .Tamanho = Tamanho}
+        Return Mostrar_Janela(New Dialogo_Modal, Titulo, Mensagem, Retorno_Foco, Botoes, Estilos_Botoes, Botao_Padrao, Tamanho,
+                              Texto, Controle, Botoes_CollView, Botao_Exibir, Somente_Exibir, Estilo_Botoes, Estilos_Botao,
+                              Botao_Cancelar, Padrao_e_Canto)
+    End Function
+
+    Friend Shared Function Mostrar_Janela(Janela As Dialogo_Modal, Titulo As String, Mensagem As String, Retorno_Foco As Object,
+                                          Botoes As Object, Estilos_Botoes As Object, Botao_Padrao As Object,
+                                          Tamanho As Tamanhos_Dialogo_Modal, Texto As String, Controle As Object,
+                                          Botoes_CollView As Object, Botao_Exibir As Object, Somente_Exibir As Object,
+                                          Estilo_Botoes As Object, Estilos_Botao As Object, Botao_Cancelar As Object,
+                                          Padrao_e_Canto As Object) As String
+        With Janela
+            .Title = Titulo
+            .Texto = If(String.IsNullOrEmpty(Mensagem), If(Texto, ""), Mensagem)
+            .Textos_Botoes = Dialogo.Textos_Dos_Botoes(Botoes, Botoes_CollView, Botao_Exibir, Somente_Exibir)
+            .Tamanho = Tamanho
+        End With
         For Each Estilos As Object In {Estilos_Botoes, Estilo_Botoes, Estilos_Botao}
             If TypeOf Estilos Is IEnumerable(Of String) Then Janela.Estilos_Botoes = DirectCast(Estilos, IEnumerable(Of String)).ToList() : Exit For
             If TypeOf Estilos Is String Then Janela.Estilos_Botoes = New List(Of String) From {CStr(Estilos)} : Exit For

@@ -260,27 +260,58 @@ Public Module Modulo_Animacoes
     ''' the content asks for) in Tempo ms after Atraso ms, then runs Callback. Liberar_Altura_Largura: at the end
     ''' the height is freed (automatic) instead of staying at Altura_Final.
     ''' </summary>
-    <Extension>
     Public Sub Animar_Altura(Elemento As FrameworkElement, Optional Altura_Inicial As Double? = Nothing,
                              Optional Altura_Final As Double? = Nothing, Optional Aceleracao As Double? = Nothing,
-                             Optional Tempo As Integer = 300, Optional Atraso As Integer = 0,
+                             Optional Tempo As Double = 300, Optional Atraso As Double = 0,
                              Optional Callback As Opacidade_CallBack = Nothing, Optional Liberar_Altura_Largura As Boolean = False,
-                             Optional Terminou As Opacidade_CallBack = Nothing, Optional Duracao As Object = Nothing)
+                             Optional Terminou As Opacidade_CallBack = Nothing, Optional Duracao As Object = Nothing,
+                             Optional Tamanho_Final_CallBack As Opacidade_CallBack = Nothing)
         If Elemento Is Nothing Then Exit Sub
         Animar_Medida(Elemento, FrameworkElement.HeightProperty, Altura_Inicial, Altura_Final, Aceleracao,
-                      Inteiro(Tempo, Duracao), Atraso, Primeira(Callback, Terminou), Liberar_Altura_Largura)
+                      CInt(Inteiro(CInt(Tempo), Duracao)), CInt(Atraso), Primeira(Callback, Terminou, Tamanho_Final_CallBack), Liberar_Altura_Largura)
     End Sub
 
     ''' <summary>Animar_Altura for the width.</summary>
-    <Extension>
     Public Sub Animar_Largura(Elemento As FrameworkElement, Optional Largura_Inicial As Double? = Nothing,
                               Optional Largura_Final As Double? = Nothing, Optional Aceleracao As Double? = Nothing,
-                              Optional Tempo As Integer = 300, Optional Atraso As Integer = 0,
+                              Optional Tempo As Double = 300, Optional Atraso As Double = 0,
                               Optional Callback As Opacidade_CallBack = Nothing, Optional Liberar_Altura_Largura As Boolean = False,
-                              Optional Terminou As Opacidade_CallBack = Nothing, Optional Duracao As Object = Nothing)
+                              Optional Terminou As Opacidade_CallBack = Nothing, Optional Duracao As Object = Nothing,
+                             Optional Tamanho_Final_CallBack As Opacidade_CallBack = Nothing)
         If Elemento Is Nothing Then Exit Sub
         Animar_Medida(Elemento, FrameworkElement.WidthProperty, Largura_Inicial, Largura_Final, Aceleracao,
-                      Inteiro(Tempo, Duracao), Atraso, Primeira(Callback, Terminou), Liberar_Altura_Largura)
+                      CInt(Inteiro(CInt(Tempo), Duracao)), CInt(Atraso), Primeira(Callback, Terminou, Tamanho_Final_CallBack), Liberar_Altura_Largura)
+    End Sub
+
+    ' The panels of a screen also animate as extensions (Grid_Lista.Animar_Altura(...)). They are declared for the panel
+    ' types only: an extension on every element would capture the unqualified calls made inside a screen.
+
+    <Extension>
+    Public Sub Animar_Altura(Painel As Grid, Optional Altura_Inicial As Double? = Nothing, Optional Altura_Final As Double? = Nothing,
+                             Optional Aceleracao As Double? = Nothing, Optional Tempo As Double = 300, Optional Atraso As Double = 0,
+                             Optional Callback As Opacidade_CallBack = Nothing, Optional Liberar_Altura_Largura As Boolean = False)
+        Animar_Altura(DirectCast(Painel, FrameworkElement), Altura_Inicial, Altura_Final, Aceleracao, Tempo, Atraso, Callback, Liberar_Altura_Largura)
+    End Sub
+
+    <Extension>
+    Public Sub Animar_Largura(Painel As Grid, Optional Largura_Inicial As Double? = Nothing, Optional Largura_Final As Double? = Nothing,
+                             Optional Aceleracao As Double? = Nothing, Optional Tempo As Double = 300, Optional Atraso As Double = 0,
+                             Optional Callback As Opacidade_CallBack = Nothing, Optional Liberar_Altura_Largura As Boolean = False)
+        Animar_Largura(DirectCast(Painel, FrameworkElement), Largura_Inicial, Largura_Final, Aceleracao, Tempo, Atraso, Callback, Liberar_Altura_Largura)
+    End Sub
+
+    <Extension>
+    Public Sub Animar_Altura(Painel As StackPanel, Optional Altura_Inicial As Double? = Nothing, Optional Altura_Final As Double? = Nothing,
+                             Optional Aceleracao As Double? = Nothing, Optional Tempo As Double = 300, Optional Atraso As Double = 0,
+                             Optional Callback As Opacidade_CallBack = Nothing, Optional Liberar_Altura_Largura As Boolean = False)
+        Animar_Altura(DirectCast(Painel, FrameworkElement), Altura_Inicial, Altura_Final, Aceleracao, Tempo, Atraso, Callback, Liberar_Altura_Largura)
+    End Sub
+
+    <Extension>
+    Public Sub Animar_Largura(Painel As StackPanel, Optional Largura_Inicial As Double? = Nothing, Optional Largura_Final As Double? = Nothing,
+                             Optional Aceleracao As Double? = Nothing, Optional Tempo As Double = 300, Optional Atraso As Double = 0,
+                             Optional Callback As Opacidade_CallBack = Nothing, Optional Liberar_Altura_Largura As Boolean = False)
+        Animar_Largura(DirectCast(Painel, FrameworkElement), Largura_Inicial, Largura_Final, Aceleracao, Tempo, Atraso, Callback, Liberar_Altura_Largura)
     End Sub
 
     Private Sub Animar_Medida(Elemento As FrameworkElement, Propriedade As DependencyProperty, Inicial As Double?, Final As Double?,

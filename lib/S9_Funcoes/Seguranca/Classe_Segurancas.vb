@@ -1,0 +1,179 @@
+Imports System.Reflection
+Imports System.Windows
+Imports System.Windows.Media
+Imports S9_Ambiente
+Imports S9_Classe_Dados
+
+Namespace Seguranca
+    ''' <summary>
+    ''' The security entries of the employees (table Segurancas): each entry names an item of Segurancas_Existentes (a
+    ''' screen) and the rights the employee has on it. As a data class it holds one employee's entries for the employee
+    ''' screen; Consultar_Seguranca answers whether the current user may do something on a screen.
+    ''' </summary>
+    Public Class Classe_Segurancas
+        Inherits S9Classe_Dados(Of Segurancas)
+
+        ''' <summary>What is being done on the screen. The names the screens use are synonyms of four actions:
+        ''' 0 open/use, 1 include, 2 change, 3 delete.</summary>
+        Public Enum Tipo_Funcao
+            Acessar = 0
+            Visualizar = 0
+            Pesquisar = 0
+            Botao = 0
+            Confirmar = 0
+            Atualizar = 0
+            Manipulacao = 0
+            Funcao_1 = 0
+            Funcao_2 = 0
+            Funcao_Permitido = 0
+            PASTA_E_BOTAO_1 = 0
+            Incluir = 1
+            Inserir = 1
+            Inclusao = 1
+            Inclui = 1
+            Insercao = 1
+            Inserir_Registro = 1
+            Cadastrar = 1
+            Cadastro_Add = 1
+            Gravar = 1
+            Gravação = 1
+            Gravacao_Insercao = 1
+            Grava_Inclusao = 1
+            Salvar = 1
+            Lancar = 1
+            Alterar = 2
+            Altera = 2
+            Alteracao = 2
+            Alterar_Registro = 2
+            Editar = 2
+            Edicao = 2
+            Cadastro_Alterar = 2
+            Gravacao_Edicao = 2
+            Grava_Alteracao = 2
+            Excluir = 3
+            Exclui = 3
+            Exclusao = 3
+            Exclusão = 3
+            Apagar = 3
+            Apagar_Registro = 3
+            Deletar = 3
+            DELETE = 3
+            A = 3
+        End Enum
+
+        Public Sub New()
+            MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+        End Sub
+
+        Public Sub New(DbEntity As S9DbContext)
+            MyBase.New(DbEntity)
+        End Sub
+
+        ''' <summary>The entries in the order they were saved (new ones last), for the grid.</summary>
+        Public ReadOnly Property Lista_Ordenada As IList
+            Get
+                If Lista Is Nothing Then Return New List(Of Segurancas)
+                Return Lista.Cast(Of Segurancas)().OrderBy(Function(S) If(S.Ordem = 0, Integer.MaxValue, S.Ordem)).ToList()
+            End Get
+        End Property
+
+#Region "Consulta"
+
+        ''' <summary>
+        ''' Whether the employee may do the function on the screen (Tela: the screen's security name). When not, and
+        ''' Exibir_Mensagem, the refusal (Mensagem, or a standard text) is shown in a dialog over the screen that holds
+        ''' Componente, and the focus goes back to Componente. Usuario_Alternativo: the check is for another user than the
+        ''' one logged in (the screens pass that user's number), so the refusal names no one.
+        ''' </summary>
+        Public Shared Function Consultar_Seguranca(Funcionario As Integer, Tela As String,
+                                                   Optional Funcao As Tipo_Funcao = Tipo_Funcao.Acessar,
+                                                   Optional Componente As Object = Nothing,
+                                                   Optional Mensagem As String = "",
+                                                   Optional Exibir_Mensagem As Boolean = True,
+                                                   Optional Usuario_Alternativo As Boolean = False) As Boolean
+            If Direitos_Seguranca.Permite(Ler_Direitos(Funcionario, Tela), Funcao) Then Return True
+            If Exibir_Mensagem Then
+                Dim Texto As String = Mensagem
+                If String.IsNullOrWhiteSpace(Texto) Then Texto = Texto_Recusa(Tela, Funcao, If(Usuario_Alternativo, "", Apelido_Usuario()))
+                Avisar(Texto, TryCast(Componente, DependencyObject))
+            End If
+            Return False
+        End Function
+
+        ''' <summary>The rights of the employee on the screen; Nothing when the screen has no entry for the employee.</summary>
+        Public Shared Function Ler_Direitos(Funcionario As Integer, Tela As String) As Direitos_Seguranca
+            Dim Item As Item_Seguranca = Segurancas_Existentes.Instancia.Localizar(Tela)
+            Using Contexto As S9DbContext = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID, False)
+                For Each Entrada As Segurancas In Contexto.Set(Of Segurancas)().ToList()
+                    If Inteiro(Valor(Entrada, "Funcionario")) = Funcionario AndAlso Da_Tela(Entrada, Tela, Item) Then
+                        Return New Direitos_Seguranca With {.Gravar = Entrada.Gravar, .Alterar = Entrada.Alterar, .Apagar = Entrada.Apagar}
+                    End If
+                Next
+            End Using
+            Return Nothing
+        End Function
+
+        ''' <summary>Whether the entry is the screen's: by the screen name it keeps, or by the code (and group) of its item.</summary>
+        Private Shared Function Da_Tela(Entrada As Object, Tela As String, Item As Item_Seguranca) As Boolean
+            Dim Nome As Object = Valor(Entrada, "Tela")
+            If TypeOf Nome Is String Then Return String.Equals(CStr(Nome), Tela, StringComparison.OrdinalIgnoreCase)
+            If Item Is Nothing Then Return False
+            Dim Grupo As Object = Valor(Entrada, "Grupo_Sistema")
+            If Grupo IsNot Nothing Then
+                Return Inteiro(Valor(Grupo, "Codigo")) = Item.Codigo AndAlso String.Equals(Convert.ToString(Valor(Grupo, "Grupo")), Item.Grupo)
+            End If
+            Dim Opcao As Object = Valor(Entrada, "Opcao_Sistema")
+            Return Opcao IsNot Nothing AndAlso Inteiro(Valor(Opcao, "Codigo")) = Item.Codigo
+        End Function
+
+        Private Shared Function Valor(Objeto As Object, Nome As String) As Object
+            If Objeto Is Nothing Then Return Nothing
+            Dim Propriedade As PropertyInfo = Objeto.GetType().GetProperty(Nome)
+            Return If(Propriedade Is Nothing, Nothing, Propriedade.GetValue(Objeto))
+        End Function
+
+        Private Shared Function Inteiro(V As Object) As Integer
+            Return If(V IsNot Nothing AndAlso IsNumeric(V), CInt(V), Integer.MinValue)
+        End Function
+
+        ''' <summary>The standard refusal: "O funcionário 'X' não tem permissão para alterar em Cli For."</summary>
+        Public Shared Function Texto_Recusa(Tela As String, Funcao As Tipo_Funcao, Apelido As String) As String
+            Dim Acao As String
+            Select Case Direitos_Seguranca.Acao_Da_Funcao(Funcao)
+                Case Tipo_Funcao.Incluir : Acao = "incluir"
+                Case Tipo_Funcao.Alterar : Acao = "alterar"
+                Case Tipo_Funcao.Excluir : Acao = "apagar"
+                Case Else : Acao = "acessar"
+            End Select
+            Dim Quem As String = If(String.IsNullOrEmpty(Apelido), "O funcionário", "O funcionário '" & Apelido & "'")
+            Return Quem & " não tem permissão para " & Acao & " em " & If(Tela, "").Replace("_", " ") & "."
+        End Function
+
+        Private Shared Function Apelido_Usuario() As String
+            Dim Usuario As Object = Ambiente.Usuario_Atual.Instancia
+            Return Convert.ToString(Valor(Usuario, "Apelido"))
+        End Function
+
+        ''' <summary>Shows the refusal over the screen holding the component (its Tela_Raiz/Tela_Em_Si), or in a window.</summary>
+        Private Shared Sub Avisar(Texto As String, Componente As DependencyObject)
+            Dim Raiz As FrameworkElement = Nothing, Em_Si As FrameworkElement = Nothing
+            Dim Atual As DependencyObject = Componente
+            While Atual IsNot Nothing AndAlso Raiz Is Nothing
+                Dim FE As FrameworkElement = TryCast(Atual, FrameworkElement)
+                If FE IsNot Nothing Then
+                    Raiz = TryCast(FE.FindName("Tela_Raiz"), FrameworkElement)
+                    Em_Si = TryCast(FE.FindName("Tela_Em_Si"), FrameworkElement)
+                End If
+                Atual = If(TypeOf Atual Is Visual, VisualTreeHelper.GetParent(Atual), LogicalTreeHelper.GetParent(Atual))
+            End While
+            If Raiz IsNot Nothing Then
+                Dialogo.Exibir(Raiz, Em_Si, "Atenção", Texto, Tamanho:=Tamanhos_Dialogo_Modal.Medio, Retorno_Foco:=Componente)
+            Else
+                Dialogo_Modal.Mostrar("Atenção", Texto, Componente)
+            End If
+        End Sub
+
+#End Region
+
+    End Class
+End Namespace
