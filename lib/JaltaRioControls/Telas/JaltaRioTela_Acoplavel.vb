@@ -382,14 +382,25 @@ Public Class JaltaRioTela_Acoplavel
         End Get
     End Property
 
-    ''' <summary>Runs each time the screen is loaded; screens extend it.</summary>
+    ''' <summary>Runs each time the screen is loaded (opened, docked, undocked): puts the keyboard focus back where
+    ''' the user left it, or on Foco, or on the first field. Screens extend it.</summary>
     Protected Overridable Sub Tela_Acoplavel_Loaded(sender As Object, e As RoutedEventArgs)
-        If Foco Is Nothing AndAlso _Ultimo_Foco Is Nothing Then MoveFocus(New TraversalRequest(FocusNavigationDirection.First))
+        Dispatcher.BeginInvoke(Sub()
+                                   If IsKeyboardFocusWithin Then Return
+                                   Dim Elemento = TryCast(_Ultimo_Foco, UIElement)
+                                   If Elemento IsNot Nothing AndAlso Elemento.IsVisible AndAlso Elemento.IsEnabled AndAlso IsAncestorOf(Elemento) Then
+                                       Elemento.Focus()
+                                   ElseIf Foco IsNot Nothing Then
+                                       Foco.Focus()
+                                   Else
+                                       MoveFocus(New TraversalRequest(FocusNavigationDirection.First))
+                                   End If
+                               End Sub, Threading.DispatcherPriority.Input)
     End Sub
 
-    ''' <summary>Runs each time the screen is unloaded; screens extend it.</summary>
+    ''' <summary>Runs each time the screen is unloaded; once it is closed it forgets where the focus was. Screens extend it.</summary>
     Protected Overridable Sub Tela_Acoplavel_Unloaded(sender As Object, e As RoutedEventArgs)
-        _Ultimo_Foco = Nothing
+        If Not Acoplado AndAlso _Janela_Host Is Nothing Then _Ultimo_Foco = Nothing
     End Sub
 
     ''' <summary>Runs when the user leaves the screen: remembers where the keyboard focus was.</summary>
@@ -415,7 +426,6 @@ Public Class JaltaRioTela_Acoplavel
         _Carregada = True
         RaiseEvent Carregando()
         RaiseEvent Carregar_Tela()
-        If Foco IsNot Nothing Then Foco.Focus()
     End Sub
 
     Private Sub Tela_PreviewGotKeyboardFocus(sender As Object, e As KeyboardFocusChangedEventArgs)
