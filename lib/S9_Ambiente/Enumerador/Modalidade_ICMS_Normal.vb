@@ -1,13 +1,15 @@
 Namespace Enumerador
 
     ''' <summary>
-    ''' How the ICMS base is set (NF-e field modBC); the values are the codes of the NF-e layout.
+    ''' Which ICMS base a tax class forces: the value of the products, a margin (MVA), a price list
+    ''' (Pauta), a fixed value, or none (exempt).
     ''' </summary>
     Public Enum Modalidade_ICMS_Normal
-        Margem_Valor_Agregado = 0
-        Pauta = 1
-        Preco_Tabelado_Maximo = 2
-        Valor_Operacao = 3
+        Valores_Produtos
+        MVA
+        Pauta
+        Valor_Fixo
+        Isento
     End Enum
 
 End Namespace

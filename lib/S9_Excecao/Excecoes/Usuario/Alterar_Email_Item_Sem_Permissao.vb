@@ -1,7 +1,7 @@
 Namespace Excecoes.Usuario
 
     Public Class Alterar_Email_Item_Sem_Permissao
-        Inherits Exception
+        Inherits Usuario_Sem_Permissao
 
         Public Sub New()
             MyBase.New("O usuário não tem permissão para alterar o e-mail deste item.")

@@ -1,7 +1,0 @@
-Namespace Enumerador
-
-    Public Enum Licencas
-        Modulos
-    End Enum
-
-End Namespace

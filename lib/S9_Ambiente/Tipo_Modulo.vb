@@ -1,8 +1,0 @@
-''' <summary>
-''' The program module running: the initial menu or the management (Gestao) module, where child
-''' screens open as tabs.
-''' </summary>
-Public Enum Tipo_Modulo
-    S9_Menu_Inicial
-    S9_Gestao
-End Enum
