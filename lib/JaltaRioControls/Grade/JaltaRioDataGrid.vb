@@ -1647,6 +1647,7 @@ Public Class JaltaRioDataGrid
             _Rodape.InvalidateVisual()
         ElseIf _Rodape IsNot Nothing Then
             Camada.Remove(_Rodape)
+            _Rodape.Desligar()
             _Rodape = Nothing
             Padding = New Thickness(Padding.Left, Padding.Top, Padding.Right, Math.Max(0, Padding.Bottom - Rodape_Adorno.Altura))
         End If
@@ -1668,7 +1669,16 @@ Public Class JaltaRioDataGrid
             MyBase.New(Grade)
             Me.Grade = Grade
             IsHitTestVisible = False
-            AddHandler Grade.LayoutUpdated, Sub() InvalidateVisual()
+            AddHandler Grade.LayoutUpdated, AddressOf Grade_Arrumada
+        End Sub
+
+        ''' <summary>Column widths and scrolling move the totals: the footer is drawn again after each layout of the grid.</summary>
+        Private Sub Grade_Arrumada(sender As Object, e As EventArgs)
+            InvalidateVisual()
+        End Sub
+
+        Public Sub Desligar()
+            RemoveHandler Grade.LayoutUpdated, AddressOf Grade_Arrumada
         End Sub
 
         Protected Overrides Sub OnRender(Desenho As DrawingContext)
@@ -1724,7 +1734,7 @@ Public Class JaltaRioDataGrid
 
     ''' <summary>Writes the rows the grid shows (filtered and sorted) to a spreadsheet file.</summary>
     Public Sub Exportar(Exportar As Formato_Exportacao, Nome_do_Arquivo As String)
-        Using Documento = SpreadsheetDocument.Create(Nome_do_Arquivo, DocumentFormat.OpenXml.SpreadsheetDocumentType.Workbook)
+        Using Documento = JaltaRio_Funcoes.OpenXml_Document_Helper.Criar_SpreadSheet(Nome_do_Arquivo)
             Prepara_Dados_Exportacao(Documento, Linhas_Visiveis(), If(Caption, IO.Path.GetFileNameWithoutExtension(Nome_do_Arquivo)))
             Documento.WorkbookPart.Workbook.Save()
         End Using
@@ -1737,7 +1747,7 @@ Public Class JaltaRioDataGrid
     Public Sub Imprimir(Titulo As String, Optional Subtitulo As String = "", Optional Orientacao As Object = Nothing,
                         Optional Filtros As String = "", Optional Cabecalho_Extra As Object = Nothing, Optional Rodape_Extra As Object = Nothing)
         Dim Impressao As New PrintDialog
-        If Impressao.ShowDialog() <> True Then Exit Sub
+        If Not Impressao.ShowDialog().GetValueOrDefault() Then Exit Sub
 
         Dim Largura = Impressao.PrintableAreaWidth
         Dim Altura = Impressao.PrintableAreaHeight
