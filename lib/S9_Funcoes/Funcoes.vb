@@ -181,6 +181,48 @@ Public Module Funcoes
         End Function
     End Class
 
+    ''' <summary>Pictures chosen by the user for the photo fields.</summary>
+    Public Class Arquivos_Fotos
+        ''' <summary>
+        ''' Asks for a picture file and returns it as JPEG text (base 64), reduced to fit Largura x Altura and to at most
+        ''' Tamanho_Maximo_KB. A cancelled choice returns "" with Mensagem empty; a file that cannot be used returns ""
+        ''' with the reason in Mensagem.
+        ''' </summary>
+        Public Shared Function Le_Foto_JPG(Tamanho_Maximo_KB As Integer, ByRef Mensagem As String,
+                                           Optional Largura As Integer = 800, Optional Altura As Integer = 600) As String
+            Mensagem = ""
+            Dim Escolha As New Microsoft.Win32.OpenFileDialog With {
+                .Filter = "Imagens|*.jpg;*.jpeg;*.png;*.bmp;*.gif|Todos os arquivos|*.*", .Title = "Selecione a foto"}
+            If Escolha.ShowDialog() <> True Then Return ""
+            Try
+                Dim Original As New Imaging.BitmapImage
+                Original.BeginInit()
+                Original.CacheOption = Imaging.BitmapCacheOption.OnLoad
+                Original.UriSource = New Uri(Escolha.FileName)
+                Original.EndInit()
+                Dim Escala As Double = Math.Min(1, Math.Min(Largura / Original.PixelWidth, Altura / Original.PixelHeight))
+                Dim Reduzida As Imaging.BitmapSource = New Imaging.TransformedBitmap(Original, New ScaleTransform(Escala, Escala))
+                For Qualidade As Integer = 90 To 10 Step -10
+                    Dim Codificador As New Imaging.JpegBitmapEncoder With {.QualityLevel = Qualidade}
+                    Codificador.Frames.Add(Imaging.BitmapFrame.Create(Reduzida))
+                    Using Fluxo As New IO.MemoryStream
+                        Codificador.Save(Fluxo)
+                        If Fluxo.Length <= Tamanho_Maximo_KB * 1024L OrElse Qualidade = 10 Then
+                            If Fluxo.Length > Tamanho_Maximo_KB * 1024L Then
+                                Mensagem = "A foto é grande demais (máximo de " & Tamanho_Maximo_KB & " KB)."
+                                Return ""
+                            End If
+                            Return Convert.ToBase64String(Fluxo.ToArray())
+                        End If
+                    End Using
+                Next
+            Catch ex As Exception When TypeOf ex Is NotSupportedException OrElse TypeOf ex Is IO.IOException OrElse TypeOf ex Is UnauthorizedAccessException
+                Mensagem = "Não foi possível ler a foto: " & ex.Message
+            End Try
+            Return ""
+        End Function
+    End Class
+
     ''' <summary>Money helpers.</summary>
     Public Class Financeiras_Matematicas
         ''' <summary>Rounds the value in place to the number of decimal places (0 to 3), halves away from zero.</summary>
