@@ -32,6 +32,15 @@ Public Class JaltaRioClasseItem_Dados
         End Set
     End Property
 
+    ''' <summary>
+    ''' An item whose value is an enumeration member stands for that member (to read its code
+    ''' or name).
+    ''' </summary>
+    Public Shared Narrowing Operator CType(Item As JaltaRioClasseItem_Dados) As [Enum]
+        If Item Is Nothing Then Return Nothing
+        Return DirectCast(Item.Valor, [Enum])
+    End Operator
+
     Public Overrides Function ToString() As String
         Return If(_Descricao, If(_Valor Is Nothing, "", _Valor.ToString))
     End Function

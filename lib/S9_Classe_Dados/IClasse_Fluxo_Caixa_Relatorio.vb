@@ -6,8 +6,14 @@ Public Interface IClasse_Fluxo_Caixa_Relatorio
     ''' <summary>The branch chosen for the report (a sub-table detail of the screen).</summary>
     ReadOnly Property Detalhe_Filial As Object
 
+    ''' <summary>The kind of report chosen.</summary>
+    ReadOnly Property Tipo As [Enum]
+
     ''' <summary>Reads the balances; Pesquisa_Concluida follows, with the error if any.</summary>
     Sub Pesquisa_Saldo()
+
+    ''' <summary>Builds and shows the report of the chosen kind.</summary>
+    Function Imprimir() As Task
 
     Event Pesquisa_Concluida(ex As Exception)
 

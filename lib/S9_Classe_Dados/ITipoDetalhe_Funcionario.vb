@@ -3,9 +3,7 @@
 ''' </summary>
 Public Interface ITipoDetalhe_Funcionario
 
-    Property Ordem_Funcionario As Integer
-
-    ''' <summary>True for the row that belongs to the employee being edited.</summary>
     Property Dono As Boolean
+    Property Ordem_Funcionario As Integer
 
 End Interface

@@ -87,12 +87,24 @@ Partial Public Class S9DbContext
     End Function
 
     ''' <summary>
-    ''' The entities of this library: the classes that derive from BindableBase directly.
+    ''' The entities of this library: the row classes derived from BindableBase, with a key
+    ''' Ordem. A row class that others derive from (a search row such as Cli_For_Movimento) is
+    ''' no table: its properties are columns of the tables of the classes derived from it.
     ''' </summary>
     Public Shared Function Tipos_Entidades() As IEnumerable(Of Type)
-        Return From Tipo In GetType(S9DbContext).Assembly.GetTypes()
-               Where Tipo.IsClass AndAlso Not Tipo.IsAbstract AndAlso Not Tipo.IsGenericType AndAlso Not Tipo.IsNested _
-                     AndAlso Tipo.BaseType Is GetType(BindableBase) AndAlso Tipo.GetProperty("Ordem") IsNot Nothing
+        Dim Linhas = (From Tipo In GetType(S9DbContext).Assembly.GetTypes()
+                      Where Tipo.IsClass AndAlso Not Tipo.IsAbstract AndAlso Not Tipo.IsNested AndAlso E_Linha(Tipo)).ToList()
+        Return Linhas.Where(Function(Tipo) Not Linhas.Any(Function(Outro) Outro.BaseType Is Tipo)).ToList()
+    End Function
+
+    Private Shared Function E_Linha(Tipo As Type) As Boolean
+        If Tipo.GetProperty("Ordem") Is Nothing Then Return False
+        Dim Base = Tipo
+        While Base IsNot Nothing AndAlso Base IsNot GetType(BindableBase)
+            If Base.IsGenericType OrElse Base.Assembly IsNot GetType(S9DbContext).Assembly Then Return False
+            Base = Base.BaseType
+        End While
+        Return Base IsNot Nothing
     End Function
 
     Protected Overrides Sub OnModelCreating(Modelo As DbModelBuilder)

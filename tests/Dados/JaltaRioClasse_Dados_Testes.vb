@@ -151,7 +151,7 @@ Public Class JaltaRioClasse_Dados_Testes
     Public Sub Falha_Sem_Erro_Do_Servidor_Vira_Falha_Insercao_Com_A_Causa()
         Dim Causa As New DbUpdateException("falhou", New InvalidOperationException("detalhe"))
 
-        Dim Traduzida = JaltaRioClasse_Dados(Of Linha_Teste, Contexto_Teste).Traduz_Falha(Causa, True)
+        Dim Traduzida = JaltaRioClasse_Dados.Traduz_Falha(Causa, True)
 
         Assert.IsType(Of Falha_Insercao)(Traduzida)
         Assert.Same(Causa, Traduzida.InnerException)

@@ -10,7 +10,7 @@ Public Class S9DbContext_Testes
         Versao_Fixa.Registrar()
         Using Contexto As New S9DbContext("Data Source=sem_servidor;Initial Catalog=teste")
             Dim Objetos = DirectCast(Contexto, IObjectContextAdapter).ObjectContext
-            Dim Tabelas = Objetos.MetadataWorkspace.GetItems(Of EntityContainer)(DataSpace.CSpace).Single().BaseEntitySets.ToList()
+            Dim Tabelas = Objetos.MetadataWorkspace.GetItems(Of EntityContainer)(DataSpace.CSpace).Single().BaseEntitySets.OfType(Of EntitySet)().ToList()
 
             Assert.Equal(S9DbContext.Tipos_Entidades().Select(Function(T) T.Name).OrderBy(Function(N) N), Tabelas.Select(Function(T) T.ElementType.Name).OrderBy(Function(N) N))
             Assert.All(Tabelas, Sub(T) Assert.Equal({"Ordem"}, T.ElementType.KeyMembers.Select(Function(K) K.Name)))

@@ -66,26 +66,6 @@ Public Class Cli_For_Movimento
         End Set
     End Property
 
-    Private _Formato_Layout As String
-    Public Property Formato_Layout As String
-        Get
-            Return _Formato_Layout
-        End Get
-        Set(value As String)
-            SetProperty(_Formato_Layout, value)
-        End Set
-    End Property
-
-    Private _Linha_Banco_Dados As String
-    Public Property Linha_Banco_Dados As String
-        Get
-            Return _Linha_Banco_Dados
-        End Get
-        Set(value As String)
-            SetProperty(_Linha_Banco_Dados, value)
-        End Set
-    End Property
-
     Private _Nome As String
     Public Property Nome As String
         Get

@@ -1,3 +1,4 @@
+Imports System.Collections.ObjectModel
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
@@ -26,12 +27,12 @@ Public Class Frete
         End Set
     End Property
 
-    Private _Frete_Estado As Decimal
-    Public Property Frete_Estado As Decimal
+    Private _Frete_Estado As ICollection(Of Frete_Estado) = New ObservableCollection(Of Frete_Estado)
+    Public Property Frete_Estado As ICollection(Of Frete_Estado)
         Get
             Return _Frete_Estado
         End Get
-        Set(value As Decimal)
+        Set(value As ICollection(Of Frete_Estado))
             SetProperty(_Frete_Estado, value)
         End Set
     End Property

@@ -4,27 +4,7 @@ Imports JaltaRio_Classe_Dados
 ''' Row of the table Funcionarios.
 ''' </summary>
 Public Class Funcionarios
-    Inherits BindableBase
-
-    Private _Ordem As Integer
-    Public Property Ordem As Integer
-        Get
-            Return _Ordem
-        End Get
-        Set(value As Integer)
-            SetProperty(_Ordem, value)
-        End Set
-    End Property
-
-    Private _Apelido As String
-    Public Property Apelido As String
-        Get
-            Return _Apelido
-        End Get
-        Set(value As String)
-            SetProperty(_Apelido, value)
-        End Set
-    End Property
+    Inherits FuncionariosBase
 
     Private _Bairro As String
     Public Property Bairro As String
@@ -96,16 +76,6 @@ Public Class Funcionarios
         End Set
     End Property
 
-    Private _Foto_Imagem As Byte()
-    Public Property Foto_Imagem As Byte()
-        Get
-            Return _Foto_Imagem
-        End Get
-        Set(value As Byte())
-            SetProperty(_Foto_Imagem, value)
-        End Set
-    End Property
-
     Private _ID As Integer
     Public Property ID As Integer
         Get
@@ -126,16 +96,6 @@ Public Class Funcionarios
         End Set
     End Property
 
-    Private _Linha_Banco_Dados As String
-    Public Property Linha_Banco_Dados As String
-        Get
-            Return _Linha_Banco_Dados
-        End Get
-        Set(value As String)
-            SetProperty(_Linha_Banco_Dados, value)
-        End Set
-    End Property
-
     Private _Nome As String
     Public Property Nome As String
         Get
@@ -143,16 +103,6 @@ Public Class Funcionarios
         End Get
         Set(value As String)
             SetProperty(_Nome, value)
-        End Set
-    End Property
-
-    Private _Ordem_Funcionario As Integer
-    Public Property Ordem_Funcionario As Integer
-        Get
-            Return _Ordem_Funcionario
-        End Get
-        Set(value As Integer)
-            SetProperty(_Ordem_Funcionario, value)
         End Set
     End Property
 

@@ -56,6 +56,16 @@ Public Class Funcionarios_Conf
         End Set
     End Property
 
+    Private _Tela As String
+    Public Property Tela As String
+        Get
+            Return _Tela
+        End Get
+        Set(value As String)
+            SetProperty(_Tela, value)
+        End Set
+    End Property
+
     Private _Template As String
     Public Property Template As String
         Get

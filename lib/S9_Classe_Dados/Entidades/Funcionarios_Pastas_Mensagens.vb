@@ -1,3 +1,5 @@
+Imports System.Collections.ObjectModel
+Imports System.ComponentModel.DataAnnotations.Schema
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
@@ -26,32 +28,35 @@ Public Class Funcionarios_Pastas_Mensagens
         End Set
     End Property
 
-    Private _Pasta_Mae As String
-    Public Property Pasta_Mae As String
+    Private _Pasta_Mae As Funcionarios_Pastas_Mensagens
+    <NotMapped>
+    Public Property Pasta_Mae As Funcionarios_Pastas_Mensagens
         Get
             Return _Pasta_Mae
         End Get
-        Set(value As String)
+        Set(value As Funcionarios_Pastas_Mensagens)
             SetProperty(_Pasta_Mae, value)
         End Set
     End Property
 
-    Private _Sub_Pastas As String
-    Public Property Sub_Pastas As String
+    Private _Sub_Pastas As ObservableCollection(Of Funcionarios_Pastas_Mensagens)
+    <NotMapped>
+    Public Property Sub_Pastas As ObservableCollection(Of Funcionarios_Pastas_Mensagens)
         Get
             Return _Sub_Pastas
         End Get
-        Set(value As String)
+        Set(value As ObservableCollection(Of Funcionarios_Pastas_Mensagens))
             SetProperty(_Sub_Pastas, value)
         End Set
     End Property
 
-    Private _Total As Decimal
-    Public Property Total As Decimal
+    Private _Total As Integer
+    <NotMapped>
+    Public Property Total As Integer
         Get
             Return _Total
         End Get
-        Set(value As Decimal)
+        Set(value As Integer)
             SetProperty(_Total, value)
         End Set
     End Property

@@ -1,3 +1,4 @@
+Imports System.Collections.ObjectModel
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
@@ -26,12 +27,12 @@ Public Class Grupos
         End Set
     End Property
 
-    Private _View_Funcionarios_Grupos As String
-    Public Property View_Funcionarios_Grupos As String
+    Private _View_Funcionarios_Grupos As ICollection(Of View_Funcionarios_Grupos) = New ObservableCollection(Of View_Funcionarios_Grupos)
+    Public Property View_Funcionarios_Grupos As ICollection(Of View_Funcionarios_Grupos)
         Get
             Return _View_Funcionarios_Grupos
         End Get
-        Set(value As String)
+        Set(value As ICollection(Of View_Funcionarios_Grupos))
             SetProperty(_View_Funcionarios_Grupos, value)
         End Set
     End Property

@@ -4,17 +4,7 @@ Imports JaltaRio_Classe_Dados
 ''' Row of the table Grupos_Funcionarios.
 ''' </summary>
 Public Class Grupos_Funcionarios
-    Inherits BindableBase
-
-    Private _Ordem As Integer
-    Public Property Ordem As Integer
-        Get
-            Return _Ordem
-        End Get
-        Set(value As Integer)
-            SetProperty(_Ordem, value)
-        End Set
-    End Property
+    Inherits Grupos_Funcionarios_Detalhe
 
     Private _Codigo As String
     Public Property Codigo As String

@@ -76,16 +76,6 @@ Public Class Layout_Impressao
         End Set
     End Property
 
-    Private _Linha_Banco_Dados As String
-    Public Property Linha_Banco_Dados As String
-        Get
-            Return _Linha_Banco_Dados
-        End Get
-        Set(value As String)
-            SetProperty(_Linha_Banco_Dados, value)
-        End Set
-    End Property
-
     Private _Margem_Direita As Decimal
     Public Property Margem_Direita As Decimal
         Get

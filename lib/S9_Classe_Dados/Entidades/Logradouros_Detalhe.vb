@@ -86,14 +86,11 @@ Public Class Logradouros_Detalhe
         End Set
     End Property
 
-    Private _Tipo_Endereco As String
-    Public Property Tipo_Endereco As String
+    ''' <summary>The street type and name together ("Rua" and "A" give "Rua A").</summary>
+    Public ReadOnly Property Tipo_Endereco As String
         Get
-            Return _Tipo_Endereco
+            Return (If(Tipo, "") & " " & If(Endereco, "")).Trim()
         End Get
-        Set(value As String)
-            SetProperty(_Tipo_Endereco, value)
-        End Set
     End Property
 
 End Class

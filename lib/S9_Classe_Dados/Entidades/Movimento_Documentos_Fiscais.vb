@@ -46,16 +46,6 @@ Public Class Movimento_Documentos_Fiscais
         End Set
     End Property
 
-    Private _Linha_Banco_Dados As String
-    Public Property Linha_Banco_Dados As String
-        Get
-            Return _Linha_Banco_Dados
-        End Get
-        Set(value As String)
-            SetProperty(_Linha_Banco_Dados, value)
-        End Set
-    End Property
-
     Private _Modelo As String
     Public Property Modelo As String
         Get

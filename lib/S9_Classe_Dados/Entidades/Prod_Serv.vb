@@ -4,17 +4,7 @@ Imports JaltaRio_Classe_Dados
 ''' Row of the table Prod_Serv.
 ''' </summary>
 Public Class Prod_Serv
-    Inherits BindableBase
-
-    Private _Ordem As Integer
-    Public Property Ordem As Integer
-        Get
-            Return _Ordem
-        End Get
-        Set(value As Integer)
-            SetProperty(_Ordem, value)
-        End Set
-    End Property
+    Inherits Prod_Serv_Busca
 
     Private _Apelido As String
     Public Property Apelido As String
@@ -36,16 +26,6 @@ Public Class Prod_Serv
         End Set
     End Property
 
-    Private _Codigo As String
-    Public Property Codigo As String
-        Get
-            Return _Codigo
-        End Get
-        Set(value As String)
-            SetProperty(_Codigo, value)
-        End Set
-    End Property
-
     Private _Controla_Estoque As Decimal
     Public Property Controla_Estoque As Decimal
         Get
@@ -53,26 +33,6 @@ Public Class Prod_Serv
         End Get
         Set(value As Decimal)
             SetProperty(_Controla_Estoque, value)
-        End Set
-    End Property
-
-    Private _Linha_Banco_Dados As String
-    Public Property Linha_Banco_Dados As String
-        Get
-            Return _Linha_Banco_Dados
-        End Get
-        Set(value As String)
-            SetProperty(_Linha_Banco_Dados, value)
-        End Set
-    End Property
-
-    Private _Nome As String
-    Public Property Nome As String
-        Get
-            Return _Nome
-        End Get
-        Set(value As String)
-            SetProperty(_Nome, value)
         End Set
     End Property
 
@@ -123,16 +83,6 @@ Public Class Prod_Serv
         End Get
         Set(value As Decimal)
             SetProperty(_Qtde_Fracionada_Casas_Decimais, value)
-        End Set
-    End Property
-
-    Private _Tipo As String
-    Public Property Tipo As String
-        Get
-            Return _Tipo
-        End Get
-        Set(value As String)
-            SetProperty(_Tipo, value)
         End Set
     End Property
 

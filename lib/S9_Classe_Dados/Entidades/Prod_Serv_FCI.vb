@@ -4,17 +4,7 @@ Imports JaltaRio_Classe_Dados
 ''' Row of the table Prod_Serv_FCI.
 ''' </summary>
 Public Class Prod_Serv_FCI
-    Inherits BindableBase
-
-    Private _Ordem As Integer
-    Public Property Ordem As Integer
-        Get
-            Return _Ordem
-        End Get
-        Set(value As Integer)
-            SetProperty(_Ordem, value)
-        End Set
-    End Property
+    Inherits Prod_Serv_FCIBase
 
     Private _FCI As String
     Public Property FCI As String

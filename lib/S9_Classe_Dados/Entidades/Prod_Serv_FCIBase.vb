@@ -16,16 +16,6 @@ Public Class Prod_Serv_FCIBase
         End Set
     End Property
 
-    Private _Controlador_Prod_Serv_FCI As Boolean
-    Public Property Controlador_Prod_Serv_FCI As Boolean
-        Get
-            Return _Controlador_Prod_Serv_FCI
-        End Get
-        Set(value As Boolean)
-            SetProperty(_Controlador_Prod_Serv_FCI, value)
-        End Set
-    End Property
-
     Private _Data_Validade_Lote As Date?
     Public Property Data_Validade_Lote As Date?
         Get
@@ -33,16 +23,6 @@ Public Class Prod_Serv_FCIBase
         End Get
         Set(value As Date?)
             SetProperty(_Data_Validade_Lote, value)
-        End Set
-    End Property
-
-    Private _Editando As String
-    Public Property Editando As String
-        Get
-            Return _Editando
-        End Get
-        Set(value As String)
-            SetProperty(_Editando, value)
         End Set
     End Property
 

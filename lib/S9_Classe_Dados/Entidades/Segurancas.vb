@@ -76,4 +76,34 @@ Public Class Segurancas
         End Set
     End Property
 
+    Private _Initialize_Grupo As String
+    Public Property Initialize_Grupo As String
+        Get
+            Return _Initialize_Grupo
+        End Get
+        Set(value As String)
+            SetProperty(_Initialize_Grupo, value)
+        End Set
+    End Property
+
+    Private _Initialize_Opcao As String
+    Public Property Initialize_Opcao As String
+        Get
+            Return _Initialize_Opcao
+        End Get
+        Set(value As String)
+            SetProperty(_Initialize_Opcao, value)
+        End Set
+    End Property
+
+    Private _Seta_Funcionario As String
+    Public Property Seta_Funcionario As String
+        Get
+            Return _Seta_Funcionario
+        End Get
+        Set(value As String)
+            SetProperty(_Seta_Funcionario, value)
+        End Set
+    End Property
+
 End Class

@@ -5,6 +5,7 @@ Imports JaltaRio_Classe_Dados
 ''' </summary>
 Public Class View_Anotacoes_Grupos
     Inherits BindableBase
+    Implements ITipoDetalhe_Grupo
 
     Private _Ordem As Integer
     Public Property Ordem As Integer
@@ -13,6 +14,16 @@ Public Class View_Anotacoes_Grupos
         End Get
         Set(value As Integer)
             SetProperty(_Ordem, value)
+        End Set
+    End Property
+
+    Private _Ordem_Grupo As Integer
+    Public Property Ordem_Grupo As Integer Implements ITipoDetalhe_Grupo.Ordem_Grupo
+        Get
+            Return _Ordem_Grupo
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Grupo, value)
         End Set
     End Property
 

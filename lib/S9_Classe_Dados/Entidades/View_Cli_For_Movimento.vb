@@ -4,27 +4,7 @@ Imports JaltaRio_Classe_Dados
 ''' Row of the table View_Cli_For_Movimento.
 ''' </summary>
 Public Class View_Cli_For_Movimento
-    Inherits BindableBase
-
-    Private _Ordem As Integer
-    Public Property Ordem As Integer
-        Get
-            Return _Ordem
-        End Get
-        Set(value As Integer)
-            SetProperty(_Ordem, value)
-        End Set
-    End Property
-
-    Private _Apelido As String
-    Public Property Apelido As String
-        Get
-            Return _Apelido
-        End Get
-        Set(value As String)
-            SetProperty(_Apelido, value)
-        End Set
-    End Property
+    Inherits View_Cli_For_MovimentoBase
 
     Private _Bloqueado As Boolean
     Public Property Bloqueado As Boolean
@@ -33,26 +13,6 @@ Public Class View_Cli_For_Movimento
         End Get
         Set(value As Boolean)
             SetProperty(_Bloqueado, value)
-        End Set
-    End Property
-
-    Private _Codigo As String
-    Public Property Codigo As String
-        Get
-            Return _Codigo
-        End Get
-        Set(value As String)
-            SetProperty(_Codigo, value)
-        End Set
-    End Property
-
-    Private _Nome As String
-    Public Property Nome As String
-        Get
-            Return _Nome
-        End Get
-        Set(value As String)
-            SetProperty(_Nome, value)
         End Set
     End Property
 

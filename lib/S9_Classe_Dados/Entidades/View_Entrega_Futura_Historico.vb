@@ -16,6 +16,16 @@ Public Class View_Entrega_Futura_Historico
         End Set
     End Property
 
+    Private _Concluido As String
+    Public Property Concluido As String
+        Get
+            Return _Concluido
+        End Get
+        Set(value As String)
+            SetProperty(_Concluido, value)
+        End Set
+    End Property
+
     Private _Numero_Linha As String
     Public Property Numero_Linha As String
         Get

@@ -4,17 +4,7 @@ Imports JaltaRio_Classe_Dados
 ''' Row of the table View_Financeiro_Cobranca_Passos.
 ''' </summary>
 Public Class View_Financeiro_Cobranca_Passos
-    Inherits BindableBase
-
-    Private _Ordem As Integer
-    Public Property Ordem As Integer
-        Get
-            Return _Ordem
-        End Get
-        Set(value As Integer)
-            SetProperty(_Ordem, value)
-        End Set
-    End Property
+    Inherits View_Financeiro_Cobranca_PassosBase
 
     Private _Data_Vencimento As Date?
     Public Property Data_Vencimento As Date?

@@ -26,16 +26,6 @@ Public Class View_Financeiro_Contas_Detalhes
         End Set
     End Property
 
-    Private _Linha_Banco_Dados As String
-    Public Property Linha_Banco_Dados As String
-        Get
-            Return _Linha_Banco_Dados
-        End Get
-        Set(value As String)
-            SetProperty(_Linha_Banco_Dados, value)
-        End Set
-    End Property
-
     Private _Ordem_Lancamento_Bancario As Integer
     Public Property Ordem_Lancamento_Bancario As Integer
         Get

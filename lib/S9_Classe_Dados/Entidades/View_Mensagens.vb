@@ -1,3 +1,4 @@
+Imports System.Collections.ObjectModel
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
@@ -36,12 +37,12 @@ Public Class View_Mensagens
         End Set
     End Property
 
-    Private _NView_Mensagens_Funcionarios As String
-    Public Property NView_Mensagens_Funcionarios As String
+    Private _NView_Mensagens_Funcionarios As ICollection(Of View_Mensagens_Funcionarios) = New ObservableCollection(Of View_Mensagens_Funcionarios)
+    Public Property NView_Mensagens_Funcionarios As ICollection(Of View_Mensagens_Funcionarios)
         Get
             Return _NView_Mensagens_Funcionarios
         End Get
-        Set(value As String)
+        Set(value As ICollection(Of View_Mensagens_Funcionarios))
             SetProperty(_NView_Mensagens_Funcionarios, value)
         End Set
     End Property
@@ -66,12 +67,12 @@ Public Class View_Mensagens
         End Set
     End Property
 
-    Private _View_Mensagens_Funcionarios As String
-    Public Property View_Mensagens_Funcionarios As String
+    Private _View_Mensagens_Funcionarios As ICollection(Of View_Mensagens_Funcionarios) = New ObservableCollection(Of View_Mensagens_Funcionarios)
+    Public Property View_Mensagens_Funcionarios As ICollection(Of View_Mensagens_Funcionarios)
         Get
             Return _View_Mensagens_Funcionarios
         End Get
-        Set(value As String)
+        Set(value As ICollection(Of View_Mensagens_Funcionarios))
             SetProperty(_View_Mensagens_Funcionarios, value)
         End Set
     End Property

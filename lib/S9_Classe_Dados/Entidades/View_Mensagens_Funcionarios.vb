@@ -66,6 +66,16 @@ Public Class View_Mensagens_Funcionarios
         End Set
     End Property
 
+    Private _Pasta As String
+    Public Property Pasta As String
+        Get
+            Return _Pasta
+        End Get
+        Set(value As String)
+            SetProperty(_Pasta, value)
+        End Set
+    End Property
+
     Private _Ultimo As String
     Public Property Ultimo As String
         Get

@@ -16,4 +16,24 @@ Public Class View_Prod_Serv_Promocional
         End Set
     End Property
 
+    Private _Nome_Filial As String
+    Public Property Nome_Filial As String
+        Get
+            Return _Nome_Filial
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Filial, value)
+        End Set
+    End Property
+
+    Private _Nome_Tabela As String
+    Public Property Nome_Tabela As String
+        Get
+            Return _Nome_Tabela
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Tabela, value)
+        End Set
+    End Property
+
 End Class

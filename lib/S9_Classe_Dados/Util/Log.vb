@@ -6,7 +6,7 @@ Namespace Util.Log
     ''' The activity log: each entry (Log_Geral) says who, where and when did what. Writing an
     ''' entry never stops the work it describes: a failure to write is only traced.
     ''' </summary>
-    Partial Public Module Log
+    Public Module Log
 
         Public Sub Escrever(Modulo As [Enum].Modulo, Telas As [Enum].Telas, Acao As [Enum].Acao_BASICO, Optional Descricao As String = "")
             Gravar_Entrada(Modulo.ToString, Telas.ToString, Acao.ToString, Descricao)

@@ -1,9 +1,9 @@
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
-''' Row of the table MetodoAcaoTela.
+''' Row of the table Classe_Imposto.
 ''' </summary>
-Public Class MetodoAcaoTela
+Public Class Classe_Imposto
     Inherits BindableBase
 
     Private _Ordem As Integer
