@@ -1135,16 +1135,6 @@ Public Class JaltaRioButton
         End Set
     End Property
 
-    Public Shared ReadOnly KeyProperty As DependencyProperty = DependencyProperty.Register("Key", GetType(String), GetType(JaltaRioButton))
-    Public Property Key As String
-        Get
-            Return CType(GetValue(KeyProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(KeyProperty, value)
-        End Set
-    End Property
-
     Public Shared ReadOnly KeyModifiersProperty As DependencyProperty = DependencyProperty.Register("KeyModifiers", GetType(String), GetType(JaltaRioButton))
     Public Property KeyModifiers As String
         Get

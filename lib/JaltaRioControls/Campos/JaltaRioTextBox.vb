@@ -519,16 +519,6 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly ReadonlyProperty As DependencyProperty = DependencyProperty.Register("Readonly", GetType(String), GetType(JaltaRioTextBox))
-    Public Property [Readonly] As String
-        Get
-            Return CType(GetValue(ReadonlyProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(ReadonlyProperty, value)
-        End Set
-    End Property
-
     Public Shared ReadOnly Codigo_Visual_OkProperty As DependencyProperty = DependencyProperty.Register("Codigo_Visual_Ok", GetType(String), GetType(JaltaRioTextBox))
     Public Property Codigo_Visual_Ok As String
         Get
@@ -2256,6 +2246,16 @@ Public Class JaltaRioTextBox
         End Get
         Set(value As Boolean)
             SetValue(IsTextoPequenoGeralProperty, value)
+        End Set
+    End Property
+
+    Public Shared ReadOnly ReadOnlyProperty As DependencyProperty = DependencyProperty.Register("ReadOnly", GetType(Boolean), GetType(JaltaRioTextBox))
+    Public Property [ReadOnly] As Boolean
+        Get
+            Return CType(GetValue(ReadOnlyProperty), Boolean)
+        End Get
+        Set(value As Boolean)
+            SetValue(ReadOnlyProperty, value)
         End Set
     End Property
 
@@ -4839,16 +4839,6 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly Placeholder_TextProperty As DependencyProperty = DependencyProperty.Register("Placeholder_Text", GetType(String), GetType(JaltaRioTextBox))
-    Public Property Placeholder_Text As String
-        Get
-            Return CType(GetValue(Placeholder_TextProperty), String)
-        End Get
-        Set(value As String)
-            SetValue(Placeholder_TextProperty, value)
-        End Set
-    End Property
-
     Public Shared ReadOnly Read_OnlyProperty As DependencyProperty = DependencyProperty.Register("Read_Only", GetType(Boolean), GetType(JaltaRioTextBox))
     Public Property Read_Only As Boolean
         Get
@@ -5276,6 +5266,16 @@ Public Class JaltaRioTextBox
         End Get
         Set(value As String)
             SetValue(Mascara_MinimaProperty, value)
+        End Set
+    End Property
+
+    Public Shared ReadOnly PlaceHolder_TextProperty As DependencyProperty = DependencyProperty.Register("PlaceHolder_Text", GetType(String), GetType(JaltaRioTextBox))
+    Public Property PlaceHolder_Text As String
+        Get
+            Return CType(GetValue(PlaceHolder_TextProperty), String)
+        End Get
+        Set(value As String)
+            SetValue(PlaceHolder_TextProperty, value)
         End Set
     End Property
 
