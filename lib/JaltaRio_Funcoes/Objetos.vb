@@ -13,6 +13,10 @@ Public Module Objetos
     ''' otherwise its error is raised.
     ''' </summary>
     Public Sub Transfere_Dados(Of TOrigem, TDestino)(Origem As TOrigem, Destino As TDestino, Optional Ignorar As String() = Nothing, Optional Somente As String() = Nothing, Optional Ignorar_Erros As Boolean = False)
+        Transfere_Dados(CObj(Origem), CObj(Destino), Ignorar, Somente, Ignorar_Erros)
+    End Sub
+
+    Public Sub Transfere_Dados(Origem As Object, Destino As Object, Optional Ignorar As String() = Nothing, Optional Somente As String() = Nothing, Optional Ignorar_Erros As Boolean = False)
         If Origem Is Nothing OrElse Destino Is Nothing Then Exit Sub
 
         Dim Tipo_Destino As Type = Destino.GetType()

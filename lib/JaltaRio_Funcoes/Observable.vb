@@ -30,11 +30,26 @@ Public Module Observable
         Next
     End Sub
 
+    ''' <summary>For lists whose item type is not known here.</summary>
+    Public Sub AddRange(Colecao As Object, Itens As IEnumerable)
+        If Colecao Is Nothing OrElse Itens Is Nothing Then Exit Sub
+        For Each Item In Itens.Cast(Of Object)().ToList()
+            Colecao.Add(Item)
+        Next
+    End Sub
+
     <Extension()>
     Public Sub RemoveRange(Of T)(Colecao As ICollection(Of T), Itens As IEnumerable)
         If Colecao Is Nothing OrElse Itens Is Nothing Then Exit Sub
         For Each Item In Itens.Cast(Of Object)().ToList()
             Colecao.Remove(CType(Item, T))
+        Next
+    End Sub
+
+    Public Sub RemoveRange(Colecao As Object, Itens As IEnumerable)
+        If Colecao Is Nothing OrElse Itens Is Nothing Then Exit Sub
+        For Each Item In Itens.Cast(Of Object)().ToList()
+            Colecao.Remove(Item)
         Next
     End Sub
 
