@@ -450,12 +450,12 @@ Public Class Tela_Financeiro_Minha_Lista_Busca_Cheques
                 Select Case _Parcela.Tela_Origem
 
 
-                    Case Ex_Enumeradores.Ler_Codigo(Ambiente.Enumerador.Financeiro.Tela_De_Origem.Conta_A_Pagar),
-                         Ex_Enumeradores.Ler_Codigo(Ambiente.Enumerador.Financeiro.Tela_De_Origem.Conta_A_Receber),
-                         Ex_Enumeradores.Ler_Codigo(Ambiente.Enumerador.Financeiro.Tela_De_Origem.Conta_Recorrente),
-                         Ex_Enumeradores.Ler_Codigo(Ambiente.Enumerador.Financeiro.Tela_De_Origem.SubConta_Nota_Entrada),
-                         Ex_Enumeradores.Ler_Codigo(Ambiente.Enumerador.Financeiro.Tela_De_Origem.Cheque),
-                         Ex_Enumeradores.Ler_Codigo(Ambiente.Enumerador.Financeiro.Tela_De_Origem.Emprestimo)
+                    Case Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Financeiro.Tela_De_Origem.Conta_A_Pagar),
+                         Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Financeiro.Tela_De_Origem.Conta_A_Receber),
+                         Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Financeiro.Tela_De_Origem.Conta_Recorrente),
+                         Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Financeiro.Tela_De_Origem.SubConta_Nota_Entrada),
+                         Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Financeiro.Tela_De_Origem.Cheque),
+                         Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Financeiro.Tela_De_Origem.Emprestimo)
 
                         Dim _Tela_Link_Financeiro As New Tela_Link_Financeiro_Contas(_Parcela.Ordem, True, False, False, False)
 
@@ -464,7 +464,7 @@ Public Class Tela_Financeiro_Minha_Lista_Busca_Cheques
                                     Me.Tela_Em_Si,
                                     True, 300, 0, True, Nothing, Nothing, True, Nothing)
 
-                    Case Ex_Enumeradores.Ler_Codigo(Ambiente.Enumerador.Financeiro.Tela_De_Origem.Caixa)
+                    Case Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Financeiro.Tela_De_Origem.Caixa)
 
                         Dim _Tela_Link_Caixa As New Tela_Link_Caixa(_Parcela.Ordem, False)
 
@@ -473,7 +473,7 @@ Public Class Tela_Financeiro_Minha_Lista_Busca_Cheques
                                     Me.Tela_Em_Si,
                                     True, 300, 0, True, Nothing, Nothing, True, Nothing)
 
-                    Case Ex_Enumeradores.Ler_Codigo(Ambiente.Enumerador.Financeiro.Tela_De_Origem.Movimento_Estoque)
+                    Case Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Financeiro.Tela_De_Origem.Movimento_Estoque)
 
                         Dim _Tela_Link_Movimento As New Tela_Link_Movimento(_Parcela.Ordem, True, True)
 
@@ -482,8 +482,8 @@ Public Class Tela_Financeiro_Minha_Lista_Busca_Cheques
                                     Me.Tela_Em_Si,
                                     True, 300, 0, True, Nothing, Nothing, True, Nothing)
 
-                    Case Ex_Enumeradores.Ler_Codigo(Ambiente.Enumerador.Financeiro.Tela_De_Origem.Recebimento_A_Vista),
-                         Ex_Enumeradores.Ler_Codigo(Ambiente.Enumerador.Financeiro.Tela_De_Origem.OS)
+                    Case Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Financeiro.Tela_De_Origem.Recebimento_A_Vista),
+                         Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Financeiro.Tela_De_Origem.OS)
 
                         Dim _Tela_Link_Credito As New Tela_Link_Credito_Cliente(_Parcela.Ordem, True, True)
 
@@ -492,8 +492,8 @@ Public Class Tela_Financeiro_Minha_Lista_Busca_Cheques
                                     Me.Tela_Em_Si,
                                     True, 300, 0, True, Nothing, Nothing, True, Nothing)
 
-                    Case Ex_Enumeradores.Ler_Codigo(Ambiente.Enumerador.Financeiro.Tela_De_Origem.Conta_Caderno),
-                         Ex_Enumeradores.Ler_Codigo(Ambiente.Enumerador.Financeiro.Tela_De_Origem.Conta_A_Receber_Parcela)
+                    Case Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Financeiro.Tela_De_Origem.Conta_Caderno),
+                         Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Financeiro.Tela_De_Origem.Conta_A_Receber_Parcela)
 
                         Dim _Tela_Link_Caderno As New Tela_Link_Conta_Caderno(_Parcela.Ordem, True)
 

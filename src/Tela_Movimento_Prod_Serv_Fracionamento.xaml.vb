@@ -97,7 +97,7 @@ Public Class Tela_Movimento_Prod_Serv_Fracionamento : Inherits JaltaRioControls.
 
             ' A branch without a client order cannot split products. The dialog closes the screen,
             ' and DataContext and dirty tracking are never set up.
-            If Ambiente.Filial_Atual.Instancia.Ordem_Cli_For = 0 Then
+            If CType(Ambiente.Filial_Atual.Instancia, S9_Classe_Dados.Filiais).Ordem_Cli_For = 0 Then
                 Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "Esta filial não está habilitada a efetuar fracionamento de produtos." + vbNewLine + _
                    "Crie um cliente para esta filial.", Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Nothing, _
                        Sub() Botoes_Controle_Tela.Fechar(), "", TextAlignment.Center, False, True, False)
@@ -282,7 +282,7 @@ Public Class Tela_Movimento_Prod_Serv_Fracionamento : Inherits JaltaRioControls.
                   Nivel_Log.Baixo, _
                   Descricao, _
                   0, 0, "", _
-                  Ambiente.Filial_Atual.Instancia.Ordem, _
+                  CType(Ambiente.Filial_Atual.Instancia, S9_Classe_Dados.Filiais).Ordem, _
                   0, False)
     End Sub
 
@@ -328,7 +328,7 @@ Public Class Tela_Movimento_Prod_Serv_Fracionamento : Inherits JaltaRioControls.
         Select Case Opcao
             Case "MENU_CONFIGURAR_TELA"
                 If Not _Permite_Abrir_Configuracao Then
-                    Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "O funcionário '" & Ambiente.Usuario_Atual.Instancia.Apelido & "' não tem permissão para abrir a tela de configurações.", _
+                    Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "O funcionário '" & CType(Ambiente.Usuario_Atual.Instancia, S9_Classe_Dados.Funcionarios).Apelido & "' não tem permissão para abrir a tela de configurações.", _
                                   Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Button_Limpar, Nothing, "", TextAlignment.Center, False, True, False)
                 Else
                     Dim Tela_Configurar_Tela = New UC_Movimento_Prod_Serv_Fracionamento_Configurar_Tela

@@ -25,7 +25,7 @@ Partial Public Class Tela_Rel_A_Fazer
                 Case S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorios_A_Fazer.Geral
                     Await _Controlador.Pesquisar_A_Fazer_Geral
                     Dim _Log As String = "Imprimiu relatório - " & _Controlador.Tipo_Relatorio
-                    S9_Classe_Dados.Util.Log.Log.Escrever(S9_Ambiente.Enumerador.Modulo.Relatorios, S9_Ambiente.Enumerador.Telas.Tela_Relatorio_A_Fazer_Geral, S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir, _Log)
+                    S9_Classe_Dados.Util.Log.Log.Escrever(S9_Classe_Dados.Util.Log.Enum.Modulo.Relatorios, S9_Classe_Dados.Util.Log.Enum.Telas.Tela_Relatorio_A_Fazer_Geral, S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir, _Log)
             End Select
             S9_Classes.Relatorio.Retorno_Foco = btnImprimir
 

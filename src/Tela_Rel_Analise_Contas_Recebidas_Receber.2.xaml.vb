@@ -23,7 +23,7 @@ Partial Public Class Tela_Rel_Analise_Contas_Recebidas_Receber
                 Case S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorios_Contas.Geral
                     Await _Controlador.Pesquisar_Contas_Gerais()
                     Dim _Log As String = "Imprimiu relatório - " & _Controlador.Tipo_Relatorio
-                    S9_Classe_Dados.Util.Log.Log.Escrever(S9_Ambiente.Enumerador.Modulo.Relatorios, S9_Ambiente.Enumerador.Telas.Tela_Relatorio_Receber_Analise_Geral, S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir, _Log)
+                    S9_Classe_Dados.Util.Log.Log.Escrever(S9_Classe_Dados.Util.Log.Enum.Modulo.Relatorios, S9_Classe_Dados.Util.Log.Enum.Telas.Tela_Relatorio_Receber_Analise_Geral, S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir, _Log)
             End Select
             S9_Classes.Relatorio.Retorno_Foco = btnImprimir
             _Controlador.Abrir_Relatorios()

@@ -24,7 +24,7 @@ Partial Public Class Tela_Rel_Centro_De_Custo
                 Case S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorios_Centro_De_Custo.Consumo
                     Await _Controlador.Pesquisar_Custos_Consumo()
                     Dim _Log As String = "Imprimiu relatório - " & _Controlador.Tipo_Relatorio
-                    S9_Classe_Dados.Util.Log.Log.Escrever(S9_Ambiente.Enumerador.Modulo.Relatorios, S9_Ambiente.Enumerador.Telas.Tela_Relatorio_Custos_Consumo, S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir, _Log)
+                    S9_Classe_Dados.Util.Log.Log.Escrever(S9_Classe_Dados.Util.Log.Enum.Modulo.Relatorios, S9_Classe_Dados.Util.Log.Enum.Telas.Tela_Relatorio_Custos_Consumo, S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir, _Log)
 
             End Select
             S9_Classes.Relatorio.Retorno_Foco = btnImprimir

@@ -28,11 +28,11 @@ Partial Public Class Tela_Rel_Compromissos
                     ' If Tipo_Relatorio is an enumeration, & writes its numeric value: a value of
                     ' 3 logs "Imprimiu relatório - 3".
                     Dim _Log As String = "Imprimiu relatório - " & _Controlador.Tipo_Relatorio
-                    S9_Classe_Dados.Util.Log.Log.Escrever(S9_Ambiente.Enumerador.Modulo.Relatorios, S9_Ambiente.Enumerador.Telas.Tela_Relatorio_Mensagens_Duplicidade, S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir, _Log)
+                    S9_Classe_Dados.Util.Log.Log.Escrever(S9_Classe_Dados.Util.Log.Enum.Modulo.Relatorios, S9_Classe_Dados.Util.Log.Enum.Telas.Tela_Relatorio_Mensagens_Duplicidade, S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir, _Log)
                 Case S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorios_Compromissos.Historico
                     Await _Controlador.Pesquisar_Historico
                     Dim _Log As String = "Imprimiu relatório - " & _Controlador.Tipo_Relatorio
-                    S9_Classe_Dados.Util.Log.Log.Escrever(S9_Ambiente.Enumerador.Modulo.Relatorios, S9_Ambiente.Enumerador.Telas.Tela_Relatorio_Historico, S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir, _Log)
+                    S9_Classe_Dados.Util.Log.Log.Escrever(S9_Classe_Dados.Util.Log.Enum.Modulo.Relatorios, S9_Classe_Dados.Util.Log.Enum.Telas.Tela_Relatorio_Historico, S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir, _Log)
             End Select
             S9_Classes.Relatorio.Retorno_Foco = btnImprimir
 

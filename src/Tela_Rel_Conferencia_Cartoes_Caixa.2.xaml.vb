@@ -23,7 +23,7 @@ Partial Public Class Tela_Rel_Conferencia_Cartoes_Caixa
             ' A validation exception skips both the log and the report opening.
             Await _Controlador.Pesquisar_Conf_Pgto_Cartao()
             Dim _Log As String = "Imprimiu relatório - " & _Controlador.Tipo_Relatorio
-            S9_Classe_Dados.Util.Log.Log.Escrever(S9_Ambiente.Enumerador.Modulo.Relatorios, S9_Ambiente.Enumerador.Telas.Tela_Relatorio_Conferencia_Pagamentos_Cartao, S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir, _Log)
+            S9_Classe_Dados.Util.Log.Log.Escrever(S9_Classe_Dados.Util.Log.Enum.Modulo.Relatorios, S9_Classe_Dados.Util.Log.Enum.Telas.Tela_Relatorio_Conferencia_Pagamentos_Cartao, S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir, _Log)
 
             S9_Classes.Relatorio.Retorno_Foco = btnImprimir
             _Controlador.Abrir_Relatorios()

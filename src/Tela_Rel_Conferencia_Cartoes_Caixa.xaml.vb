@@ -396,7 +396,7 @@ Partial Public Class Tela_Rel_Conferencia_Cartoes_Caixa : Inherits JaltaRioTela_
 
         Dim CamPar1 As String = ""
 
-        CamPar1 = Ambiente.Filial_Atual.Instancia.Logotipo_Pequena
+        CamPar1 = CType(Ambiente.Filial_Atual.Instancia, S9_Classe_Dados.Filiais).Logotipo_Pequena
 
         Dim Registros As Integer = Controlador.Lista.Count
 

@@ -25,7 +25,7 @@ Partial Public Class Tela_Rel_Conta_Cliente
                     ' The log is written after the query returns, so a rejected filter is never
                     ' logged.
                     Dim _Log As String = "Imprimiu relatório - " & _Controlador.Tipo_Relatorio
-                    S9_Classe_Dados.Util.Log.Log.Escrever(S9_Ambiente.Enumerador.Modulo.Relatorios, S9_Ambiente.Enumerador.Telas.Tela_Relatorio_Conta_Cliente, S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir, _Log)
+                    S9_Classe_Dados.Util.Log.Log.Escrever(S9_Classe_Dados.Util.Log.Enum.Modulo.Relatorios, S9_Classe_Dados.Util.Log.Enum.Telas.Tela_Relatorio_Conta_Cliente, S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir, _Log)
             End Select
             ' Set before opening, so the report already has its return target.
             S9_Classes.Relatorio.Retorno_Foco = btnImprimir

@@ -31,7 +31,7 @@ Partial Public Class Tela_Rel_Contas_A_Pagar_Pagas
             _Log = "Imprimiu relatório - " & JaltaRio_Funcoes.Ex_Enumeradores.Ler_Nome(_Controlador.Tipo)
             ' The log screen depends on Tipo_Relatorio. A_Pagar logs under the payables screen;
             ' every other type logs under Tela_Relatorio_A_Contas.
-            S9_Classe_Dados.Util.Log.Log.Escrever(S9_Ambiente.Enumerador.Modulo.Financeiro, If(_Controlador.Tipo_Relatorio = S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorios_Contas.A_Pagar, S9_Ambiente.Enumerador.Telas.Tela_Relatorio_A_Pagar_Geral, S9_Ambiente.Enumerador.Telas.Tela_Relatorio_A_Contas), S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir, _Log)
+            S9_Classe_Dados.Util.Log.Log.Escrever(S9_Classe_Dados.Util.Log.Enum.Modulo.Financeiro, If(_Controlador.Tipo_Relatorio = S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorios_Contas.A_Pagar, S9_Classe_Dados.Util.Log.Enum.Telas.Tela_Relatorio_A_Pagar_Geral, S9_Classe_Dados.Util.Log.Enum.Telas.Tela_Relatorio_A_Contas), S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir, _Log)
 
             Modulo_Animacoes.Ocultar_Tela(Tela_Espera)
         Catch ex As Campo_Obrigatorio_Branco

@@ -28,7 +28,7 @@ Partial Public Class Tela_Rel_Contas_Receber_Cobranca
                 Case S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorios_Contas.Contas_Originais
                     Await _Controlador.Pesquisar_Contas_Originais()
                     Dim _Log As String = "Imprimiu relatório - " & _Controlador.Tipo_Relatorio
-                    S9_Classe_Dados.Util.Log.Log.Escrever(S9_Ambiente.Enumerador.Modulo.Relatorios, S9_Ambiente.Enumerador.Telas.Tela_Relatorio_Contas_Cobranca_Originais, S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir, _Log)
+                    S9_Classe_Dados.Util.Log.Log.Escrever(S9_Classe_Dados.Util.Log.Enum.Modulo.Relatorios, S9_Classe_Dados.Util.Log.Enum.Telas.Tela_Relatorio_Contas_Cobranca_Originais, S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir, _Log)
             End Select
             S9_Classes.Relatorio.Retorno_Foco = btnImprimir
 

@@ -28,7 +28,7 @@ Partial Public Class Tela_Rel_Logs
             Dim _Log As String = "Imprimiu relatório - " & _Controlador.Tipo_Relatorio
             ' The print is logged before Abrir_Relatorios, so a failure while opening still leaves
             ' the print recorded.
-            S9_Classe_Dados.Util.Log.Log.Escrever(S9_Ambiente.Enumerador.Modulo.Relatorios, S9_Ambiente.Enumerador.Telas.Tela_Relatorio_Exclusoes_Cliente, S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir, _Log)
+            S9_Classe_Dados.Util.Log.Log.Escrever(S9_Classe_Dados.Util.Log.Enum.Modulo.Relatorios, S9_Classe_Dados.Util.Log.Enum.Telas.Tela_Relatorio_Exclusoes_Cliente, S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir, _Log)
             S9_Classes.Relatorio.Retorno_Foco = btnImprimir
             _Controlador.Abrir_Relatorios()
             Await Modulo_Animacoes.Ocultar_TelaAsync(_Tela_Espera)

@@ -28,7 +28,7 @@ Partial Public Class Tela_Rel_Prod_Serv
             Await Controlador.Pesquisar_Prod_Serv()
 
             Dim _Log As String = "Imprimiu relatório - " & Controlador.Tipo_Relatorio
-            S9_Classe_Dados.Util.Log.Log.Escrever(S9_Ambiente.Enumerador.Modulo.Relatorios, S9_Ambiente.Enumerador.Telas.Tela_Relatorio_Produtos_e_Servicos, S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir, _Log)
+            S9_Classe_Dados.Util.Log.Log.Escrever(S9_Classe_Dados.Util.Log.Enum.Modulo.Relatorios, S9_Classe_Dados.Util.Log.Enum.Telas.Tela_Relatorio_Produtos_e_Servicos, S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir, _Log)
             ' Set before Abrir_Relatorios, so the return target is already in place when the
             ' report opens.
             S9_Classes.Relatorio.Retorno_Foco = btnImprimir

@@ -97,7 +97,7 @@ Public Class UC_Contagem_Produtos_Lotes
 
             Numero_Lote.Focus()
 
-        Catch ex As Validacao.Campo_Obrigatorio_Branco
+        Catch ex As Excecoes.Validacao.Campo_Obrigatorio_Branco
             ' The matching is by exact field name from the validation. "Quantidade" and "Qtde"
             ' both point at the quantity box, and any unmatched name leaves Adicionar as the
             ' dialog's activator.
@@ -125,7 +125,7 @@ Public Class UC_Contagem_Produtos_Lotes
 
             Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", ex.Message, Objeto_Ativador:=Objeto_Ative)
 
-        Catch ex As Validacao.Campo_Incorreto
+        Catch ex As Excecoes.Validacao.Campo_Incorreto
             Select Case ex.Nome_Campo
                 Case "Data Fabricação"
                     Objeto_Ative = Data_Fabricacao
