@@ -685,6 +685,18 @@ Public Class JaltaRioDataGrid
         End Set
     End Property
 
+    Public Shared ReadOnly Nao_Mostrar_Limpar_Layout_DisponivelProperty As DependencyProperty = DependencyProperty.Register("Nao_Mostrar_Limpar_Layout_Disponivel", GetType(Boolean), GetType(JaltaRioDataGrid))
+
+    ''' <summary>Takes "Limpar layout" (back to the columns as the screen laid them out) out of the header menu.</summary>
+    Public Property Nao_Mostrar_Limpar_Layout_Disponivel As Boolean
+        Get
+            Return CType(GetValue(Nao_Mostrar_Limpar_Layout_DisponivelProperty), Boolean)
+        End Get
+        Set(value As Boolean)
+            SetValue(Nao_Mostrar_Limpar_Layout_DisponivelProperty, value)
+        End Set
+    End Property
+
     Public Shared ReadOnly ItemDoubleClickProperty As DependencyProperty = DependencyProperty.Register("ItemDoubleClick", GetType(Object), GetType(JaltaRioDataGrid))
 
     Public Property ItemDoubleClick As Object
@@ -1342,10 +1354,13 @@ Public Class JaltaRioDataGrid
         Return Convertido
     End Function
 
+    Private _Layout_Inicial As Dictionary(Of DataGridColumn, Visibility)
+
     Private Sub Grade_Carregada(sender As Object, e As RoutedEventArgs)
         For Each Coluna In Columns
             Preparar_Coluna(Coluna)
         Next
+        If _Layout_Inicial Is Nothing Then _Layout_Inicial = Columns.ToDictionary(Function(C) C, Function(C) C.Visibility)
         Aplicar_Proporcoes()
         Atualizar_Rodape()
     End Sub
@@ -1572,8 +1587,24 @@ Public Class JaltaRioDataGrid
                 Menu.Items.Add(Item)
             Next
         End If
+        If Not Nao_Mostrar_Limpar_Layout_Disponivel AndAlso _Layout_Inicial IsNot Nothing AndAlso (Escolha IsNot Nothing OrElse CanUserReorderColumns) Then
+            If Menu.Items.Count > 0 Then Menu.Items.Add(New Separator)
+            Dim Limpar_Layout As New MenuItem With {.Header = "Limpar layout"}
+            AddHandler Limpar_Layout.Click, Sub() Restaurar_Layout()
+            Menu.Items.Add(Limpar_Layout)
+        End If
         Return Menu
     End Function
+
+    ''' <summary>The columns shown and their order go back to those the screen laid out.</summary>
+    Private Sub Restaurar_Layout()
+        For Indice = 0 To Columns.Count - 1
+            Dim Coluna = Columns(Indice)
+            Coluna.DisplayIndex = Indice
+            Dim Inicial As Visibility
+            If _Layout_Inicial.TryGetValue(Coluna, Inicial) Then Coluna.Visibility = Inicial
+        Next
+    End Sub
 
     Private Shared Function Caminho_Filtro(Coluna As DataGridColumn) As String
         Dim Propria = TryCast(Coluna, JaltaRioDataGridColumn)
