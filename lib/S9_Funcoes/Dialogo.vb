@@ -111,9 +111,10 @@ Public Class Dialogo
                    Optional UIElement As Object = Nothing, Optional Value_Focus As Object = Nothing,
                    Optional Botao_Destaque As Object = Nothing, Optional Frame_Com_Foco As Object = Nothing,
                    Optional Cabecalho As String = Nothing, Optional Texto_Principal As String = Nothing,
-                   Optional Msg As String = Nothing, Optional _Botoes_Texto As Object = Nothing,
-                   Optional Dialogo_Botoes As Object = Nothing, Optional Textos_Botoes As Object = Nothing,
-                   Optional Botao1_Text As Object = Nothing, Optional Exibir_Botoes_Modal_Opcoes As Object = Nothing,
+                   Optional Msg As String = Nothing, Optional Opcao_1 As Object = Nothing,
+                   Optional _Botoes_Texto As Object = Nothing, Optional Dialogo_Botoes As Object = Nothing,
+                   Optional Textos_Botoes As Object = Nothing, Optional Botao1_Text As Object = Nothing,
+                   Optional Exibir_Botoes_Modal_Opcoes As Object = Nothing,
                    Optional _Botoes_Estilo As Object = Nothing, Optional Botoes_Estilos As Object = Nothing,
                    Optional Estilo_Botoes As Object = Nothing, Optional Estilo_Botao As Object = Nothing,
                    Optional Controles_Para_Ocultar_Nome As Object = Nothing,
@@ -161,7 +162,7 @@ Public Class Dialogo
         _Tela_Em_Si = If(Tela_Em_Si, TryCast(Tela_Conteudo, System.Windows.UIElement))
         _Titulo_Dialogo = Primeiro_Texto(Titulo, Cabecalho)
         _Texto = Primeiro_Texto(Mensagem, Texto_Principal, Msg)
-        _Textos_Botoes = Textos_Dos_Botoes(Botoes, _Botoes_Texto, Dialogo_Botoes, Textos_Botoes, Botao1_Text, Exibir_Botoes_Modal_Opcoes)
+        _Textos_Botoes = Textos_Dos_Botoes(Botoes, Opcao_1, _Botoes_Texto, Dialogo_Botoes, Textos_Botoes, Botao1_Text, Exibir_Botoes_Modal_Opcoes)
         _Texto_Botao_Padrao = Primeiro_Texto_Botao(Botao_Padrao, _Default_Ok, Botao_Default, Tecla_Escape, Padrao_Enter, Dialogo_Padrao_Em_Foco, Inicio_Foco, Enter_Padrao, Botao_Selecionado, _Padrao_Escape, Botao_Cancelar)
         _Tamanho_Dialogo = Primeiro_Tamanho(Tamanho, _Tamanho, bTamanho, Modal, Estilo, Tamanho_Dialogo, Tamanho_Modal, TamanhoDialogo, Tamanhos_Dialogo_Modal, Tipo, Tipo_Dialogo, Tipo_Tamanho_Dialogo)
         _Funcao_Retorno = Primeira_CallBack(CallBack, _CallBack_Opcional, CallBack_Opcional, _CallBack, Acao, CallBack_Botao, CallBack_Depois, CallBack_Fechar, CallBack_OK, CallBack_Opcional_Retorno, Completion_Method, Depois_Fechar, Evento_CallBack, OnComplet_Opc, Funcoes_Botoes)
@@ -230,9 +231,10 @@ Public Class Dialogo
                    Optional UIElement As Object = Nothing, Optional Value_Focus As Object = Nothing,
                    Optional Botao_Destaque As Object = Nothing, Optional Frame_Com_Foco As Object = Nothing,
                    Optional Cabecalho As String = Nothing, Optional Texto_Principal As String = Nothing,
-                   Optional Msg As String = Nothing, Optional _Botoes_Texto As Object = Nothing,
-                   Optional Dialogo_Botoes As Object = Nothing, Optional Textos_Botoes As Object = Nothing,
-                   Optional Botao1_Text As Object = Nothing, Optional Exibir_Botoes_Modal_Opcoes As Object = Nothing,
+                   Optional Msg As String = Nothing, Optional Opcao_1 As Object = Nothing,
+                   Optional _Botoes_Texto As Object = Nothing, Optional Dialogo_Botoes As Object = Nothing,
+                   Optional Textos_Botoes As Object = Nothing, Optional Botao1_Text As Object = Nothing,
+                   Optional Exibir_Botoes_Modal_Opcoes As Object = Nothing,
                    Optional _Botoes_Estilo As Object = Nothing, Optional Botoes_Estilos As Object = Nothing,
                    Optional Estilo_Botoes As Object = Nothing, Optional Estilo_Botao As Object = Nothing,
                    Optional Controles_Para_Ocultar_Nome As Object = Nothing,
@@ -308,7 +310,7 @@ Public Class Dialogo
                      Origem_Botao:=Origem_Botao, Referencia:=Referencia, Sender:=Sender,
                      Tela_Retorno_Foco:=Tela_Retorno_Foco, UIElement:=UIElement, Value_Focus:=Value_Focus,
                      Botao_Destaque:=Botao_Destaque, Frame_Com_Foco:=Frame_Com_Foco, Cabecalho:=Cabecalho,
-                     Texto_Principal:=Texto_Principal, Msg:=Msg, _Botoes_Texto:=_Botoes_Texto,
+                     Texto_Principal:=Texto_Principal, Msg:=Msg, Opcao_1:=Opcao_1, _Botoes_Texto:=_Botoes_Texto,
                      Dialogo_Botoes:=Dialogo_Botoes, Textos_Botoes:=Textos_Botoes, Botao1_Text:=Botao1_Text,
                      Exibir_Botoes_Modal_Opcoes:=Exibir_Botoes_Modal_Opcoes, _Botoes_Estilo:=_Botoes_Estilo,
                      Botoes_Estilos:=Botoes_Estilos, Estilo_Botoes:=Estilo_Botoes, Estilo_Botao:=Estilo_Botao,
@@ -388,9 +390,10 @@ Public Class Dialogo
                    Optional UIElement As Object = Nothing, Optional Value_Focus As Object = Nothing,
                    Optional Botao_Destaque As Object = Nothing, Optional Frame_Com_Foco As Object = Nothing,
                    Optional Cabecalho As String = Nothing, Optional Texto_Principal As String = Nothing,
-                   Optional Msg As String = Nothing, Optional _Botoes_Texto As Object = Nothing,
-                   Optional Dialogo_Botoes As Object = Nothing, Optional Textos_Botoes As Object = Nothing,
-                   Optional Botao1_Text As Object = Nothing, Optional Exibir_Botoes_Modal_Opcoes As Object = Nothing,
+                   Optional Msg As String = Nothing, Optional Opcao_1 As Object = Nothing,
+                   Optional _Botoes_Texto As Object = Nothing, Optional Dialogo_Botoes As Object = Nothing,
+                   Optional Textos_Botoes As Object = Nothing, Optional Botao1_Text As Object = Nothing,
+                   Optional Exibir_Botoes_Modal_Opcoes As Object = Nothing,
                    Optional _Botoes_Estilo As Object = Nothing, Optional Botoes_Estilos As Object = Nothing,
                    Optional Estilo_Botoes As Object = Nothing, Optional Estilo_Botao As Object = Nothing,
                    Optional Controles_Para_Ocultar_Nome As Object = Nothing,
@@ -466,7 +469,7 @@ Public Class Dialogo
                      Origem_Botao:=Origem_Botao, Referencia:=Referencia, Sender:=Sender,
                      Tela_Retorno_Foco:=Tela_Retorno_Foco, UIElement:=UIElement, Value_Focus:=Value_Focus,
                      Botao_Destaque:=Botao_Destaque, Frame_Com_Foco:=Frame_Com_Foco, Cabecalho:=Cabecalho,
-                     Texto_Principal:=Texto_Principal, Msg:=Msg, _Botoes_Texto:=_Botoes_Texto,
+                     Texto_Principal:=Texto_Principal, Msg:=Msg, Opcao_1:=Opcao_1, _Botoes_Texto:=_Botoes_Texto,
                      Dialogo_Botoes:=Dialogo_Botoes, Textos_Botoes:=Textos_Botoes, Botao1_Text:=Botao1_Text,
                      Exibir_Botoes_Modal_Opcoes:=Exibir_Botoes_Modal_Opcoes, _Botoes_Estilo:=_Botoes_Estilo,
                      Botoes_Estilos:=Botoes_Estilos, Estilo_Botoes:=Estilo_Botoes, Estilo_Botao:=Estilo_Botao,

@@ -9,7 +9,7 @@ Imports S9_Funcoes.Animacoes
 ''' <summary>
 ''' Wait overlay: a turning ring with a message (Mensagem), a second line (Mensagem_Auxilixar) and an optional
 ''' progress bar (Progresso_Valor of Progresso_Maximo, described by Progresso_Texto). It is shown over a screen with
-''' Modulo_Animacoes.Exibir_Tela (or Exibir/Mostrar/Start here) and leaves with Ocultar/Fechar, which enable the
+''' Modulo_Animacoes.Exibir_Tela (or Mostrar/Start here) and leaves with Ocultar/Fechar, which enable the
 ''' screen again; Fechado tells that it has left.
 ''' </summary>
 Public Class Espera_Circular
@@ -26,9 +26,6 @@ Public Class Espera_Circular
     Private ReadOnly _Giro As New RotateTransform
     Private ReadOnly _Relogio As New DispatcherTimer With {.Interval = TimeSpan.FromSeconds(1)}
     Private _Inicio_Contagem As DateTime
-
-    ''' <summary>The message of the wait shown last by Exibir (shared).</summary>
-    Private Shared _Atual As Espera_Circular
 
     ''' <summary>True once the overlay has been closed.</summary>
     Public Property Fechado As Boolean
@@ -124,22 +121,6 @@ Public Class Espera_Circular
     End Function
 
 #Region "Exibir e ocultar"
-
-    ''' <summary>Fades the overlay in where it already is.</summary>
-    Public Sub Exibir(Optional Tempo As Integer = 300, Optional Atraso As Integer = 0,
-                      Optional CallBack As Opacidade_CallBack = Nothing, Optional Desabilitar As Boolean = True)
-        Fechado = False
-        _Ativo = True
-        Modulo_Animacoes.Aparecer(Me, Tempo, Atraso, CallBack)
-    End Sub
-
-    ''' <summary>Shows a new overlay over Tela_Raiz with Tela_Em_Si disabled.</summary>
-    Public Shared Function Exibir(Tela_Raiz As UIElement, Tela_Em_Si As UIElement, Optional Mensagem As String = "") As Espera_Circular
-        Dim Espera As Espera_Circular = Modulo_Animacoes.Exibir_Espera(Mensagem, Tela_Raiz, Tela_Em_Si)
-        Espera._Ativo = True
-        _Atual = Espera
-        Return Espera
-    End Function
 
     ''' <summary>Shows a new overlay over the screen (Tela_Raiz/Tela_Em_Si) after Atraso seconds of waiting.</summary>
     Public Shared Function Start(Tela As UIElement, Tela_Raiz As UIElement, Tela_Em_Si As UIElement,

@@ -63,7 +63,8 @@ Public Module Modulo_Animacoes
                            Optional Retorno_CallBack As Opacidade_CallBack = Nothing, Optional Evento_CallBack As Opacidade_CallBack = Nothing,
                            Optional CallBack_Opacidade As Opacidade_CallBack = Nothing, Optional CallBack_Carregar_Dados As Opacidade_CallBack = Nothing,
                            Optional CallBack_Concluido As Opacidade_CallBack = Nothing, Optional Finalizar_Animacao_Callback As Opacidade_CallBack = Nothing,
-                           Optional DepoisDeCarregar As Opacidade_CallBack = Nothing, Optional CallBack_Depois As Opacidade_CallBack = Nothing)
+                           Optional DepoisDeCarregar As Opacidade_CallBack = Nothing, Optional CallBack_Depois As Opacidade_CallBack = Nothing,
+                           Optional Callback_Finalizou As Opacidade_CallBack = Nothing)
 
         Dim Alvo As UIElement = If(Tela, If(Elemento, Tela_Apresentar))
         If Alvo Is Nothing Then Exit Sub
@@ -76,7 +77,7 @@ Public Module Modulo_Animacoes
         If Transicao = Tipos_Transicoes.Nenhum OrElse (TypeOf Efeito_Fade Is Boolean AndAlso Not CBool(Efeito_Fade)) Then Duracao = 0
         Dim Ao_Final As Opacidade_CallBack = Primeira(CallBack, _Callback, CallBack_Exibir_Final, Retorno_CallBack, Evento_CallBack,
                                                       CallBack_Opacidade, CallBack_Carregar_Dados, CallBack_Concluido,
-                                                      Finalizar_Animacao_Callback, DepoisDeCarregar, CallBack_Depois)
+                                                      Finalizar_Animacao_Callback, DepoisDeCarregar, CallBack_Depois, Callback_Finalizou)
         Dim Foco As UIElement = TryCast(If(Objeto_Foco_Inicial, _Objeto_Foco_Inicial), UIElement)
 
         Dim FE As FrameworkElement = TryCast(Alvo, FrameworkElement)
@@ -194,13 +195,6 @@ Public Module Modulo_Animacoes
                          Retirar(Tela, Habilitar, Tipo = Tipo_Animacao.RemoveUsingLayout)
                          If CallBack IsNot Nothing Then CallBack()
                      End Sub)
-    End Sub
-
-    ''' <summary>Fades an element of the screen in (it was collapsed or transparent).</summary>
-    Friend Sub Aparecer(Elemento As UIElement, Optional Tempo As Integer = 300, Optional Atraso As Integer = 0,
-                        Optional CallBack As Opacidade_CallBack = Nothing)
-        If Elemento Is Nothing Then Exit Sub
-        Animar_Entrada(Elemento, Tempo, Atraso, False, Sub() If CallBack IsNot Nothing Then CallBack())
     End Sub
 
     ''' <summary>Takes an overlay out at once, without animation.</summary>
