@@ -42,6 +42,11 @@ Public Class JaltaRioButton
         Elemento.SetValue(Tamanho_Imagem_TextblockProperty, Valor)
     End Sub
 
+    ''' <summary>Esconde o botão esmaecendo-o no tempo dado (ms).</summary>
+    Public Sub Ocultar(Optional Tempo As Integer = 200, Optional Atraso As Integer = 0)
+        JaltaRio_Funcoes.Extensoes_Opacidade.Ocultar(Me, Tempo, Atraso)
+    End Sub
+
     #Region "Propriedades das telas"
     ' Valores que as telas definem no XAML; os estilos e modelos do controle os leem.
 

@@ -144,6 +144,11 @@ Public Class JaltaRioComboBox
         End If
     End Sub
 
+    ''' <summary>Mostra a lista (Visivel) ou a põe no estado Oculto.</summary>
+    Public Sub SetVisibilidade_Atual(Visivel As Boolean, Optional Oculto As Visibility = Visibility.Collapsed, Optional Concluido As Action = Nothing)
+        JaltaRio_Funcoes.Modulo_Visibilidade.SetVisibilidade_Atual(Me, Visivel, Oculto, Concluido)
+    End Sub
+
     #Region "Propriedades das telas"
     ' Valores que as telas definem no XAML; os estilos e modelos do controle os leem.
 
