@@ -1410,6 +1410,15 @@ Public Class JaltaRioDataGrid
 
 #Region "Sorting, selection, editing"
 
+    ''' <summary>A grid without a template of the screen's own takes the one whose scroll viewer is its PART_Scroll.</summary>
+    Public Overrides Sub OnApplyTemplate()
+        MyBase.OnApplyTemplate()
+        Select Case DependencyPropertyHelper.GetValueSource(Me, TemplateProperty).BaseValueSource
+            Case BaseValueSource.Default, BaseValueSource.DefaultStyle, BaseValueSource.DefaultStyleTrigger
+                Template = JaltaRioDataGridScrollViewer.Modelo_Grade
+        End Select
+    End Sub
+
     ''' <summary>Rows without a template of the screen's own get the one whose cells are JaltaRioDataGridCell.</summary>
     Protected Overrides Sub PrepareContainerForItemOverride(element As DependencyObject, item As Object)
         MyBase.PrepareContainerForItemOverride(element, item)
