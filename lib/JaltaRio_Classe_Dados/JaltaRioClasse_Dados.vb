@@ -363,8 +363,8 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
     ''' <summary>
     ''' Reads one page of the search into Lista and raises Pesquisa_Concluida.
     ''' Consulta: the search; Nothing repeats the last one. Pagina: 1 and up; 0 repeats the
-    ''' current page. Atualizar: reads in a fresh list context, so rows changed elsewhere show
-    ''' their stored values. Sem_Rastreamento: the rows are read only (not written by
+    ''' current page. Atualizar: a repeated search is built again in a fresh list context, so
+    ''' rows changed elsewhere show their stored values. Sem_Rastreamento: the rows are read only (not written by
     ''' Gravar_Lista). Acrescentar: the page is added to the rows already in Lista.
     ''' Selecionar_Primeira: the first row read becomes Linha. Sem_Evento: Pesquisa_Concluida is
     ''' not raised.
@@ -381,10 +381,12 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
         Dim Lidos As Integer = 0
 
         Try
-            If Atualizar AndAlso Not _Contexto_Externo AndAlso _Contexto_Lista IsNot Nothing Then
+            ' A search given by the caller is bound to its context, so only a repeated one is
+            ' read again in a fresh context.
+            If Atualizar AndAlso Consulta Is Nothing AndAlso Not _Contexto_Externo AndAlso _Contexto_Lista IsNot Nothing Then
                 If _Contexto_Lista IsNot _Contexto_Linha Then _Contexto_Lista.Dispose()
                 _Contexto_Lista = Nothing
-                If Consulta Is Nothing Then _Ultima_Consulta = Nothing
+                _Ultima_Consulta = Nothing
             End If
 
             If Consulta Is Nothing Then

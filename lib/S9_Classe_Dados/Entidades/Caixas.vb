@@ -26,6 +26,16 @@ Public Class Caixas
         End Set
     End Property
 
+    Private _Inativo As Boolean
+    Public Property Inativo As Boolean
+        Get
+            Return _Inativo
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Inativo, value)
+        End Set
+    End Property
+
     Private _Nome As String
     Public Property Nome As String
         Get

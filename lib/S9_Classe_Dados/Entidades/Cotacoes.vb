@@ -16,6 +16,16 @@ Public Class Cotacoes
         End Set
     End Property
 
+    Private _Cotacao As String
+    Public Property Cotacao As String
+        Get
+            Return _Cotacao
+        End Get
+        Set(value As String)
+            SetProperty(_Cotacao, value)
+        End Set
+    End Property
+
     Private _Data As Date?
     Public Property Data As Date?
         Get
@@ -23,6 +33,16 @@ Public Class Cotacoes
         End Get
         Set(value As Date?)
             SetProperty(_Data, value)
+        End Set
+    End Property
+
+    Private _Ordem_Moeda As Integer
+    Public Property Ordem_Moeda As Integer
+        Get
+            Return _Ordem_Moeda
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Moeda, value)
         End Set
     End Property
 

@@ -16,6 +16,16 @@ Public Class Filiais
         End Set
     End Property
 
+    Private _Cidade As String
+    Public Property Cidade As String
+        Get
+            Return _Cidade
+        End Get
+        Set(value As String)
+            SetProperty(_Cidade, value)
+        End Set
+    End Property
+
     Private _Codigo As String
     Public Property Codigo As String
         Get
@@ -23,6 +33,36 @@ Public Class Filiais
         End Get
         Set(value As String)
             SetProperty(_Codigo, value)
+        End Set
+    End Property
+
+    Private _Contabilista_Cidade As String
+    Public Property Contabilista_Cidade As String
+        Get
+            Return _Contabilista_Cidade
+        End Get
+        Set(value As String)
+            SetProperty(_Contabilista_Cidade, value)
+        End Set
+    End Property
+
+    Private _Contabilista_UF As String
+    Public Property Contabilista_UF As String
+        Get
+            Return _Contabilista_UF
+        End Get
+        Set(value As String)
+            SetProperty(_Contabilista_UF, value)
+        End Set
+    End Property
+
+    Private _Imagem_Fundo_Menu As String
+    Public Property Imagem_Fundo_Menu As String
+        Get
+            Return _Imagem_Fundo_Menu
+        End Get
+        Set(value As String)
+            SetProperty(_Imagem_Fundo_Menu, value)
         End Set
     End Property
 
@@ -36,6 +76,16 @@ Public Class Filiais
         End Set
     End Property
 
+    Private _Logotipo_Pequena As String
+    Public Property Logotipo_Pequena As String
+        Get
+            Return _Logotipo_Pequena
+        End Get
+        Set(value As String)
+            SetProperty(_Logotipo_Pequena, value)
+        End Set
+    End Property
+
     Private _Nome As String
     Public Property Nome As String
         Get
@@ -43,6 +93,46 @@ Public Class Filiais
         End Get
         Set(value As String)
             SetProperty(_Nome, value)
+        End Set
+    End Property
+
+    Private _Ordem_Cidade As Integer
+    Public Property Ordem_Cidade As Integer
+        Get
+            Return _Ordem_Cidade
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Cidade, value)
+        End Set
+    End Property
+
+    Private _Ordem_Cli_For As Integer
+    Public Property Ordem_Cli_For As Integer
+        Get
+            Return _Ordem_Cli_For
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Cli_For, value)
+        End Set
+    End Property
+
+    Private _UF As String
+    Public Property UF As String
+        Get
+            Return _UF
+        End Get
+        Set(value As String)
+            SetProperty(_UF, value)
+        End Set
+    End Property
+
+    Private _Utilizo_Modulos_Fiscais As String
+    Public Property Utilizo_Modulos_Fiscais As String
+        Get
+            Return _Utilizo_Modulos_Fiscais
+        End Get
+        Set(value As String)
+            SetProperty(_Utilizo_Modulos_Fiscais, value)
         End Set
     End Property
 

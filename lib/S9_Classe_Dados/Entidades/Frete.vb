@@ -37,6 +37,16 @@ Public Class Frete
         End Set
     End Property
 
+    Private _Inativo As Boolean
+    Public Property Inativo As Boolean
+        Get
+            Return _Inativo
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Inativo, value)
+        End Set
+    End Property
+
     Private _Nome As String
     Public Property Nome As String
         Get

@@ -16,4 +16,14 @@ Public Class Frete_Estado
         End Set
     End Property
 
+    Private _Estado As String
+    Public Property Estado As String
+        Get
+            Return _Estado
+        End Get
+        Set(value As String)
+            SetProperty(_Estado, value)
+        End Set
+    End Property
+
 End Class

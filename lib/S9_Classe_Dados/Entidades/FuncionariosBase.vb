@@ -36,12 +36,12 @@ Public Class FuncionariosBase
         End Set
     End Property
 
-    Private _Foto_Imagem As Byte()
-    Public Property Foto_Imagem As Byte()
+    Private _Foto_Imagem As String
+    Public Property Foto_Imagem As String
         Get
             Return _Foto_Imagem
         End Get
-        Set(value As Byte())
+        Set(value As String)
             SetProperty(_Foto_Imagem, value)
         End Set
     End Property

@@ -16,12 +16,12 @@ Public Class Funcionarios_Fotos
         End Set
     End Property
 
-    Private _Imagem As Byte()
-    Public Property Imagem As Byte()
+    Private _Imagem As String
+    Public Property Imagem As String
         Get
             Return _Imagem
         End Get
-        Set(value As Byte())
+        Set(value As String)
             SetProperty(_Imagem, value)
         End Set
     End Property

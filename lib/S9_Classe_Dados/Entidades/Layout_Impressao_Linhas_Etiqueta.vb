@@ -16,4 +16,14 @@ Public Class Layout_Impressao_Linhas_Etiqueta
         End Set
     End Property
 
+    Private _Ordem_Layout_Impressao As Integer
+    Public Property Ordem_Layout_Impressao As Integer
+        Get
+            Return _Ordem_Layout_Impressao
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Layout_Impressao, value)
+        End Set
+    End Property
+
 End Class

@@ -1,3 +1,4 @@
+Imports System.Collections.ObjectModel
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
@@ -76,6 +77,36 @@ Public Class Movimento
         End Set
     End Property
 
+    Private _Acrescimo_Valor_Somado As Decimal
+    Public Property Acrescimo_Valor_Somado As Decimal
+        Get
+            Return _Acrescimo_Valor_Somado
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Acrescimo_Valor_Somado, value)
+        End Set
+    End Property
+
+    Private _Aguardando_Cliente_Final As String
+    Public Property Aguardando_Cliente_Final As String
+        Get
+            Return _Aguardando_Cliente_Final
+        End Get
+        Set(value As String)
+            SetProperty(_Aguardando_Cliente_Final, value)
+        End Set
+    End Property
+
+    Private _Alteracoes_Offline As String
+    Public Property Alteracoes_Offline As String
+        Get
+            Return _Alteracoes_Offline
+        End Get
+        Set(value As String)
+            SetProperty(_Alteracoes_Offline, value)
+        End Set
+    End Property
+
     Private _Apagado As String
     Public Property Apagado As String
         Get
@@ -83,6 +114,46 @@ Public Class Movimento
         End Get
         Set(value As String)
             SetProperty(_Apagado, value)
+        End Set
+    End Property
+
+    Private _CRT As String
+    Public Property CRT As String
+        Get
+            Return _CRT
+        End Get
+        Set(value As String)
+            SetProperty(_CRT, value)
+        End Set
+    End Property
+
+    Private _Companhia_Seguradora As String
+    Public Property Companhia_Seguradora As String
+        Get
+            Return _Companhia_Seguradora
+        End Get
+        Set(value As String)
+            SetProperty(_Companhia_Seguradora, value)
+        End Set
+    End Property
+
+    Private _Data As Date?
+    Public Property Data As Date?
+        Get
+            Return _Data
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data, value)
+        End Set
+    End Property
+
+    Private _Data_Acerto_Emprestimo As Date?
+    Public Property Data_Acerto_Emprestimo As Date?
+        Get
+            Return _Data_Acerto_Emprestimo
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data_Acerto_Emprestimo, value)
         End Set
     End Property
 
@@ -156,6 +227,26 @@ Public Class Movimento
         End Set
     End Property
 
+    Private _Desconto_Valor_Somado As Decimal
+    Public Property Desconto_Valor_Somado As Decimal
+        Get
+            Return _Desconto_Valor_Somado
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Desconto_Valor_Somado, value)
+        End Set
+    End Property
+
+    Private _Desefetivado_Estoque As Decimal
+    Public Property Desefetivado_Estoque As Decimal
+        Get
+            Return _Desefetivado_Estoque
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Desefetivado_Estoque, value)
+        End Set
+    End Property
+
     Private _Desefetivado_Financeiro As String
     Public Property Desefetivado_Financeiro As String
         Get
@@ -163,6 +254,36 @@ Public Class Movimento
         End Get
         Set(value As String)
             SetProperty(_Desefetivado_Financeiro, value)
+        End Set
+    End Property
+
+    Private _Despesa_Acessoria As Decimal
+    Public Property Despesa_Acessoria As Decimal
+        Get
+            Return _Despesa_Acessoria
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Despesa_Acessoria, value)
+        End Set
+    End Property
+
+    Private _Documento As String
+    Public Property Documento As String
+        Get
+            Return _Documento
+        End Get
+        Set(value As String)
+            SetProperty(_Documento, value)
+        End Set
+    End Property
+
+    Private _Documento_Lancar_Nota As String
+    Public Property Documento_Lancar_Nota As String
+        Get
+            Return _Documento_Lancar_Nota
+        End Get
+        Set(value As String)
+            SetProperty(_Documento_Lancar_Nota, value)
         End Set
     End Property
 
@@ -186,6 +307,86 @@ Public Class Movimento
         End Set
     End Property
 
+    Private _Efetivando_Estoque As Decimal
+    Public Property Efetivando_Estoque As Decimal
+        Get
+            Return _Efetivando_Estoque
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Efetivando_Estoque, value)
+        End Set
+    End Property
+
+    Private _Efetivando_Financeiro As String
+    Public Property Efetivando_Financeiro As String
+        Get
+            Return _Efetivando_Financeiro
+        End Get
+        Set(value As String)
+            SetProperty(_Efetivando_Financeiro, value)
+        End Set
+    End Property
+
+    Private _Especie_ID As String
+    Public Property Especie_ID As String
+        Get
+            Return _Especie_ID
+        End Get
+        Set(value As String)
+            SetProperty(_Especie_ID, value)
+        End Set
+    End Property
+
+    Private _Finalidade As String
+    Public Property Finalidade As String
+        Get
+            Return _Finalidade
+        End Get
+        Set(value As String)
+            SetProperty(_Finalidade, value)
+        End Set
+    End Property
+
+    Private _Frete_Descricao_Conta As String
+    Public Property Frete_Descricao_Conta As String
+        Get
+            Return _Frete_Descricao_Conta
+        End Get
+        Set(value As String)
+            SetProperty(_Frete_Descricao_Conta, value)
+        End Set
+    End Property
+
+    Private _Frete_Valor_Separado_Somado As Decimal
+    Public Property Frete_Valor_Separado_Somado As Decimal
+        Get
+            Return _Frete_Valor_Separado_Somado
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Frete_Valor_Separado_Somado, value)
+        End Set
+    End Property
+
+    Private _Frete_Valor_Somado As Decimal
+    Public Property Frete_Valor_Somado As Decimal
+        Get
+            Return _Frete_Valor_Somado
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Frete_Valor_Somado, value)
+        End Set
+    End Property
+
+    Private _Gravando_Ticket As String
+    Public Property Gravando_Ticket As String
+        Get
+            Return _Gravando_Ticket
+        End Get
+        Set(value As String)
+            SetProperty(_Gravando_Ticket, value)
+        End Set
+    End Property
+
     Private _HTML_Footer_Externo As String
     Public Property HTML_Footer_Externo As String
         Get
@@ -193,6 +394,46 @@ Public Class Movimento
         End Get
         Set(value As String)
             SetProperty(_HTML_Footer_Externo, value)
+        End Set
+    End Property
+
+    Private _ICMS_Subst_Valor_Somado As Decimal
+    Public Property ICMS_Subst_Valor_Somado As Decimal
+        Get
+            Return _ICMS_Subst_Valor_Somado
+        End Get
+        Set(value As Decimal)
+            SetProperty(_ICMS_Subst_Valor_Somado, value)
+        End Set
+    End Property
+
+    Private _IR_Valor As Decimal
+    Public Property IR_Valor As Decimal
+        Get
+            Return _IR_Valor
+        End Get
+        Set(value As Decimal)
+            SetProperty(_IR_Valor, value)
+        End Set
+    End Property
+
+    Private _Indicador_Presencial As String
+    Public Property Indicador_Presencial As String
+        Get
+            Return _Indicador_Presencial
+        End Get
+        Set(value As String)
+            SetProperty(_Indicador_Presencial, value)
+        End Set
+    End Property
+
+    Private _Informacoes_Fisco As String
+    Public Property Informacoes_Fisco As String
+        Get
+            Return _Informacoes_Fisco
+        End Get
+        Set(value As String)
+            SetProperty(_Informacoes_Fisco, value)
         End Set
     End Property
 
@@ -206,13 +447,43 @@ Public Class Movimento
         End Set
     End Property
 
-    Private _Message As String
-    Public Property Message As String
+    Private _Itens As String
+    Public Property Itens As String
         Get
-            Return _Message
+            Return _Itens
         End Get
         Set(value As String)
-            SetProperty(_Message, value)
+            SetProperty(_Itens, value)
+        End Set
+    End Property
+
+    Private _Local_Despacho As String
+    Public Property Local_Despacho As String
+        Get
+            Return _Local_Despacho
+        End Get
+        Set(value As String)
+            SetProperty(_Local_Despacho, value)
+        End Set
+    End Property
+
+    Private _Local_Exportacao As String
+    Public Property Local_Exportacao As String
+        Get
+            Return _Local_Exportacao
+        End Get
+        Set(value As String)
+            SetProperty(_Local_Exportacao, value)
+        End Set
+    End Property
+
+    Private _Modelo_Nota As String
+    Public Property Modelo_Nota As String
+        Get
+            Return _Modelo_Nota
+        End Get
+        Set(value As String)
+            SetProperty(_Modelo_Nota, value)
         End Set
     End Property
 
@@ -306,13 +577,33 @@ Public Class Movimento
         End Set
     End Property
 
-    Private _Nome_Campo As String
-    Public Property Nome_Campo As String
+    Private _NF_Manual_Fiscal As String
+    Public Property NF_Manual_Fiscal As String
         Get
-            Return _Nome_Campo
+            Return _NF_Manual_Fiscal
         End Get
         Set(value As String)
-            SetProperty(_Nome_Campo, value)
+            SetProperty(_NF_Manual_Fiscal, value)
+        End Set
+    End Property
+
+    Private _NMovimento_Transferencias As ICollection(Of Movimento_Transferencias) = New ObservableCollection(Of Movimento_Transferencias)
+    Public Property NMovimento_Transferencias As ICollection(Of Movimento_Transferencias)
+        Get
+            Return _NMovimento_Transferencias
+        End Get
+        Set(value As ICollection(Of Movimento_Transferencias))
+            SetProperty(_NMovimento_Transferencias, value)
+        End Set
+    End Property
+
+    Private _Natureza_Movimento As String
+    Public Property Natureza_Movimento As String
+        Get
+            Return _Natureza_Movimento
+        End Get
+        Set(value As String)
+            SetProperty(_Natureza_Movimento, value)
         End Set
     End Property
 
@@ -326,6 +617,46 @@ Public Class Movimento
         End Set
     End Property
 
+    Private _Observacao_Fiscal As String
+    Public Property Observacao_Fiscal As String
+        Get
+            Return _Observacao_Fiscal
+        End Get
+        Set(value As String)
+            SetProperty(_Observacao_Fiscal, value)
+        End Set
+    End Property
+
+    Private _Observacao_Fiscal_Alterado As String
+    Public Property Observacao_Fiscal_Alterado As String
+        Get
+            Return _Observacao_Fiscal_Alterado
+        End Get
+        Set(value As String)
+            SetProperty(_Observacao_Fiscal_Alterado, value)
+        End Set
+    End Property
+
+    Private _Ordem_Cli_For As Integer
+    Public Property Ordem_Cli_For As Integer
+        Get
+            Return _Ordem_Cli_For
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Cli_For, value)
+        End Set
+    End Property
+
+    Private _Ordem_Credito_Cli_For As Integer
+    Public Property Ordem_Credito_Cli_For As Integer
+        Get
+            Return _Ordem_Credito_Cli_For
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Credito_Cli_For, value)
+        End Set
+    End Property
+
     Private _Ordem_Filial As Integer
     Public Property Ordem_Filial As Integer
         Get
@@ -333,6 +664,16 @@ Public Class Movimento
         End Get
         Set(value As Integer)
             SetProperty(_Ordem_Filial, value)
+        End Set
+    End Property
+
+    Private _Ordem_Financeiro As Integer
+    Public Property Ordem_Financeiro As Integer
+        Get
+            Return _Ordem_Financeiro
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Financeiro, value)
         End Set
     End Property
 
@@ -363,6 +704,36 @@ Public Class Movimento
         End Get
         Set(value As Integer)
             SetProperty(_Ordem_Vendedor1, value)
+        End Set
+    End Property
+
+    Private _Ordem_Vendedor2 As Integer
+    Public Property Ordem_Vendedor2 As Integer
+        Get
+            Return _Ordem_Vendedor2
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Vendedor2, value)
+        End Set
+    End Property
+
+    Private _Peso_Final As Decimal
+    Public Property Peso_Final As Decimal
+        Get
+            Return _Peso_Final
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Peso_Final, value)
+        End Set
+    End Property
+
+    Private _Peso_Liquido_Final As Decimal
+    Public Property Peso_Liquido_Final As Decimal
+        Get
+            Return _Peso_Liquido_Final
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Peso_Liquido_Final, value)
         End Set
     End Property
 
@@ -436,6 +807,36 @@ Public Class Movimento
         End Set
     End Property
 
+    Private _Retencao_COFINS As Decimal
+    Public Property Retencao_COFINS As Decimal
+        Get
+            Return _Retencao_COFINS
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Retencao_COFINS, value)
+        End Set
+    End Property
+
+    Private _Retencao_CSLL As String
+    Public Property Retencao_CSLL As String
+        Get
+            Return _Retencao_CSLL
+        End Get
+        Set(value As String)
+            SetProperty(_Retencao_CSLL, value)
+        End Set
+    End Property
+
+    Private _Retencao_PIS As Decimal
+    Public Property Retencao_PIS As Decimal
+        Get
+            Return _Retencao_PIS
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Retencao_PIS, value)
+        End Set
+    End Property
+
     Private _Sequencia As Integer
     Public Property Sequencia As Integer
         Get
@@ -446,6 +847,26 @@ Public Class Movimento
         End Set
     End Property
 
+    Private _Status_Nota As String
+    Public Property Status_Nota As String
+        Get
+            Return _Status_Nota
+        End Get
+        Set(value As String)
+            SetProperty(_Status_Nota, value)
+        End Set
+    End Property
+
+    Private _Tem_Erro As Boolean
+    Public Property Tem_Erro As Boolean
+        Get
+            Return _Tem_Erro
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Tem_Erro, value)
+        End Set
+    End Property
+
     Private _Tipo_Operacao As String
     Public Property Tipo_Operacao As String
         Get
@@ -453,6 +874,46 @@ Public Class Movimento
         End Get
         Set(value As String)
             SetProperty(_Tipo_Operacao, value)
+        End Set
+    End Property
+
+    Private _Tipo_Recebimento_Frete_Enum As String
+    Public Property Tipo_Recebimento_Frete_Enum As String
+        Get
+            Return _Tipo_Recebimento_Frete_Enum
+        End Get
+        Set(value As String)
+            SetProperty(_Tipo_Recebimento_Frete_Enum, value)
+        End Set
+    End Property
+
+    Private _Total_Recebido As Decimal
+    Public Property Total_Recebido As Decimal
+        Get
+            Return _Total_Recebido
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Total_Recebido, value)
+        End Set
+    End Property
+
+    Private _UF_Exportacao As String
+    Public Property UF_Exportacao As String
+        Get
+            Return _UF_Exportacao
+        End Get
+        Set(value As String)
+            SetProperty(_UF_Exportacao, value)
+        End Set
+    End Property
+
+    Private _Versao_Gravacao As String
+    Public Property Versao_Gravacao As String
+        Get
+            Return _Versao_Gravacao
+        End Get
+        Set(value As String)
+            SetProperty(_Versao_Gravacao, value)
         End Set
     End Property
 

@@ -96,6 +96,66 @@ Public Class Movimento_Ordem_Servico
         End Set
     End Property
 
+    Private _Empresa As Integer
+    Public Property Empresa As Integer
+        Get
+            Return _Empresa
+        End Get
+        Set(value As Integer)
+            SetProperty(_Empresa, value)
+        End Set
+    End Property
+
+    Private _Entregue_Data As Date?
+    Public Property Entregue_Data As Date?
+        Get
+            Return _Entregue_Data
+        End Get
+        Set(value As Date?)
+            SetProperty(_Entregue_Data, value)
+        End Set
+    End Property
+
+    Private _Entregue_Para As String
+    Public Property Entregue_Para As String
+        Get
+            Return _Entregue_Para
+        End Get
+        Set(value As String)
+            SetProperty(_Entregue_Para, value)
+        End Set
+    End Property
+
+    Private _Fechada As String
+    Public Property Fechada As String
+        Get
+            Return _Fechada
+        End Get
+        Set(value As String)
+            SetProperty(_Fechada, value)
+        End Set
+    End Property
+
+    Private _Filial As Integer
+    Public Property Filial As Integer
+        Get
+            Return _Filial
+        End Get
+        Set(value As Integer)
+            SetProperty(_Filial, value)
+        End Set
+    End Property
+
+    Private _Nome_Prod_Serv As String
+    Public Property Nome_Prod_Serv As String
+        Get
+            Return _Nome_Prod_Serv
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Prod_Serv, value)
+        End Set
+    End Property
+
     Private _Numero As String
     Public Property Numero As String
         Get
@@ -103,6 +163,46 @@ Public Class Movimento_Ordem_Servico
         End Get
         Set(value As String)
             SetProperty(_Numero, value)
+        End Set
+    End Property
+
+    Private _Ordem_Credito_Cli_For As Integer
+    Public Property Ordem_Credito_Cli_For As Integer
+        Get
+            Return _Ordem_Credito_Cli_For
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Credito_Cli_For, value)
+        End Set
+    End Property
+
+    Private _Ordem_Movimento As Integer
+    Public Property Ordem_Movimento As Integer
+        Get
+            Return _Ordem_Movimento
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Movimento, value)
+        End Set
+    End Property
+
+    Private _Ordem_Prod_Serv As Integer?
+    Public Property Ordem_Prod_Serv As Integer?
+        Get
+            Return _Ordem_Prod_Serv
+        End Get
+        Set(value As Integer?)
+            SetProperty(_Ordem_Prod_Serv, value)
+        End Set
+    End Property
+
+    Private _Tipo_Geral As String
+    Public Property Tipo_Geral As String
+        Get
+            Return _Tipo_Geral
+        End Get
+        Set(value As String)
+            SetProperty(_Tipo_Geral, value)
         End Set
     End Property
 

@@ -16,6 +16,26 @@ Public Class Operacoes
         End Set
     End Property
 
+    Private _COFINS_Percentual_Norm As Decimal
+    Public Property COFINS_Percentual_Norm As Decimal
+        Get
+            Return _COFINS_Percentual_Norm
+        End Get
+        Set(value As Decimal)
+            SetProperty(_COFINS_Percentual_Norm, value)
+        End Set
+    End Property
+
+    Private _COFINS_Percentual_Norm_Servico As Decimal
+    Public Property COFINS_Percentual_Norm_Servico As Decimal
+        Get
+            Return _COFINS_Percentual_Norm_Servico
+        End Get
+        Set(value As Decimal)
+            SetProperty(_COFINS_Percentual_Norm_Servico, value)
+        End Set
+    End Property
+
     Private _CRT_Cli_For As String
     Public Property CRT_Cli_For As String
         Get
@@ -36,6 +56,36 @@ Public Class Operacoes
         End Set
     End Property
 
+    Private _Codigo_Operacao As String
+    Public Property Codigo_Operacao As String
+        Get
+            Return _Codigo_Operacao
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_Operacao, value)
+        End Set
+    End Property
+
+    Private _Dados_Importacao As String
+    Public Property Dados_Importacao As String
+        Get
+            Return _Dados_Importacao
+        End Get
+        Set(value As String)
+            SetProperty(_Dados_Importacao, value)
+        End Set
+    End Property
+
+    Private _E_Ordem_Plano_Contas3 As String
+    Public Property E_Ordem_Plano_Contas3 As String
+        Get
+            Return _E_Ordem_Plano_Contas3
+        End Get
+        Set(value As String)
+            SetProperty(_E_Ordem_Plano_Contas3, value)
+        End Set
+    End Property
+
     Private _Entrada_Saida As String
     Public Property Entrada_Saida As String
         Get
@@ -43,6 +93,116 @@ Public Class Operacoes
         End Get
         Set(value As String)
             SetProperty(_Entrada_Saida, value)
+        End Set
+    End Property
+
+    Private _ICMS_CST_CSOSN As Decimal
+    Public Property ICMS_CST_CSOSN As Decimal
+        Get
+            Return _ICMS_CST_CSOSN
+        End Get
+        Set(value As Decimal)
+            SetProperty(_ICMS_CST_CSOSN, value)
+        End Set
+    End Property
+
+    Private _ICMS_Norm_Omitir_Opcionais_51 As Decimal
+    Public Property ICMS_Norm_Omitir_Opcionais_51 As Decimal
+        Get
+            Return _ICMS_Norm_Omitir_Opcionais_51
+        End Get
+        Set(value As Decimal)
+            SetProperty(_ICMS_Norm_Omitir_Opcionais_51, value)
+        End Set
+    End Property
+
+    Private _ICMS_Norm_Percentual_Diferido As Decimal
+    Public Property ICMS_Norm_Percentual_Diferido As Decimal
+        Get
+            Return _ICMS_Norm_Percentual_Diferido
+        End Get
+        Set(value As Decimal)
+            SetProperty(_ICMS_Norm_Percentual_Diferido, value)
+        End Set
+    End Property
+
+    Private _ICMS_Percentual_Norm As Decimal
+    Public Property ICMS_Percentual_Norm As Decimal
+        Get
+            Return _ICMS_Percentual_Norm
+        End Get
+        Set(value As Decimal)
+            SetProperty(_ICMS_Percentual_Norm, value)
+        End Set
+    End Property
+
+    Private _IPI_CST_Servico As Decimal
+    Public Property IPI_CST_Servico As Decimal
+        Get
+            Return _IPI_CST_Servico
+        End Get
+        Set(value As Decimal)
+            SetProperty(_IPI_CST_Servico, value)
+        End Set
+    End Property
+
+    Private _IPI_Percentual As Decimal
+    Public Property IPI_Percentual As Decimal
+        Get
+            Return _IPI_Percentual
+        End Get
+        Set(value As Decimal)
+            SetProperty(_IPI_Percentual, value)
+        End Set
+    End Property
+
+    Private _IPI_Percentual_Servico As Decimal
+    Public Property IPI_Percentual_Servico As Decimal
+        Get
+            Return _IPI_Percentual_Servico
+        End Get
+        Set(value As Decimal)
+            SetProperty(_IPI_Percentual_Servico, value)
+        End Set
+    End Property
+
+    Private _Imp_Fiscal_Percentual_Produto As Decimal
+    Public Property Imp_Fiscal_Percentual_Produto As Decimal
+        Get
+            Return _Imp_Fiscal_Percentual_Produto
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Imp_Fiscal_Percentual_Produto, value)
+        End Set
+    End Property
+
+    Private _Imp_Fiscal_Percentual_Servico As Decimal
+    Public Property Imp_Fiscal_Percentual_Servico As Decimal
+        Get
+            Return _Imp_Fiscal_Percentual_Servico
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Imp_Fiscal_Percentual_Servico, value)
+        End Set
+    End Property
+
+    Private _Imp_Fiscal_Tipo_Produto As String
+    Public Property Imp_Fiscal_Tipo_Produto As String
+        Get
+            Return _Imp_Fiscal_Tipo_Produto
+        End Get
+        Set(value As String)
+            SetProperty(_Imp_Fiscal_Tipo_Produto, value)
+        End Set
+    End Property
+
+    Private _Imp_Fiscal_Tipo_Servico As String
+    Public Property Imp_Fiscal_Tipo_Servico As String
+        Get
+            Return _Imp_Fiscal_Tipo_Servico
+        End Get
+        Set(value As String)
+            SetProperty(_Imp_Fiscal_Tipo_Servico, value)
         End Set
     End Property
 
@@ -56,6 +216,26 @@ Public Class Operacoes
         End Set
     End Property
 
+    Private _Impostos_Simples_Nacional As String
+    Public Property Impostos_Simples_Nacional As String
+        Get
+            Return _Impostos_Simples_Nacional
+        End Get
+        Set(value As String)
+            SetProperty(_Impostos_Simples_Nacional, value)
+        End Set
+    End Property
+
+    Private _Lotes_Tela_Expedicao As String
+    Public Property Lotes_Tela_Expedicao As String
+        Get
+            Return _Lotes_Tela_Expedicao
+        End Get
+        Set(value As String)
+            SetProperty(_Lotes_Tela_Expedicao, value)
+        End Set
+    End Property
+
     Private _Momento_Efetiva_Estoque As Decimal
     Public Property Momento_Efetiva_Estoque As Decimal
         Get
@@ -63,6 +243,56 @@ Public Class Operacoes
         End Get
         Set(value As Decimal)
             SetProperty(_Momento_Efetiva_Estoque, value)
+        End Set
+    End Property
+
+    Private _Momento_Efetiva_Financeiro As String
+    Public Property Momento_Efetiva_Financeiro As String
+        Get
+            Return _Momento_Efetiva_Financeiro
+        End Get
+        Set(value As String)
+            SetProperty(_Momento_Efetiva_Financeiro, value)
+        End Set
+    End Property
+
+    Private _Mostrar_Tela_NF As Boolean
+    Public Property Mostrar_Tela_NF As Boolean
+        Get
+            Return _Mostrar_Tela_NF
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Mostrar_Tela_NF, value)
+        End Set
+    End Property
+
+    Private _Mostrar_Tela_Ticket As Boolean
+    Public Property Mostrar_Tela_Ticket As Boolean
+        Get
+            Return _Mostrar_Tela_Ticket
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Mostrar_Tela_Ticket, value)
+        End Set
+    End Property
+
+    Private _Movimenta_Comissao As Decimal
+    Public Property Movimenta_Comissao As Decimal
+        Get
+            Return _Movimenta_Comissao
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Movimenta_Comissao, value)
+        End Set
+    End Property
+
+    Private _Movimenta_Dinheiro As String
+    Public Property Movimenta_Dinheiro As String
+        Get
+            Return _Movimenta_Dinheiro
+        End Get
+        Set(value As String)
+            SetProperty(_Movimenta_Dinheiro, value)
         End Set
     End Property
 
@@ -76,6 +306,26 @@ Public Class Operacoes
         End Set
     End Property
 
+    Private _Movimento_Efetivado As String
+    Public Property Movimento_Efetivado As String
+        Get
+            Return _Movimento_Efetivado
+        End Get
+        Set(value As String)
+            SetProperty(_Movimento_Efetivado, value)
+        End Set
+    End Property
+
+    Private _NF_Manual_Fiscal As String
+    Public Property NF_Manual_Fiscal As String
+        Get
+            Return _NF_Manual_Fiscal
+        End Get
+        Set(value As String)
+            SetProperty(_NF_Manual_Fiscal, value)
+        End Set
+    End Property
+
     Private _Nome As String
     Public Property Nome As String
         Get
@@ -83,6 +333,16 @@ Public Class Operacoes
         End Get
         Set(value As String)
             SetProperty(_Nome, value)
+        End Set
+    End Property
+
+    Private _Observacoes As String
+    Public Property Observacoes As String
+        Get
+            Return _Observacoes
+        End Get
+        Set(value As String)
+            SetProperty(_Observacoes, value)
         End Set
     End Property
 
@@ -96,6 +356,166 @@ Public Class Operacoes
         End Set
     End Property
 
+    Private _Ordem_CFOP_Prod_CF As Integer
+    Public Property Ordem_CFOP_Prod_CF As Integer
+        Get
+            Return _Ordem_CFOP_Prod_CF
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_CFOP_Prod_CF, value)
+        End Set
+    End Property
+
+    Private _Ordem_CFOP_Prod_NF As Integer
+    Public Property Ordem_CFOP_Prod_NF As Integer
+        Get
+            Return _Ordem_CFOP_Prod_NF
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_CFOP_Prod_NF, value)
+        End Set
+    End Property
+
+    Private _Ordem_CFOP_Serv_CF As Integer
+    Public Property Ordem_CFOP_Serv_CF As Integer
+        Get
+            Return _Ordem_CFOP_Serv_CF
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_CFOP_Serv_CF, value)
+        End Set
+    End Property
+
+    Private _Ordem_CFOP_Serv_NF As Integer
+    Public Property Ordem_CFOP_Serv_NF As Integer
+        Get
+            Return _Ordem_CFOP_Serv_NF
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_CFOP_Serv_NF, value)
+        End Set
+    End Property
+
+    Private _Ordem_Layout_Impressao_Ticket As Integer
+    Public Property Ordem_Layout_Impressao_Ticket As Integer
+        Get
+            Return _Ordem_Layout_Impressao_Ticket
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Layout_Impressao_Ticket, value)
+        End Set
+    End Property
+
+    Private _Ordem_Operacao_Fiscal As Integer
+    Public Property Ordem_Operacao_Fiscal As Integer
+        Get
+            Return _Ordem_Operacao_Fiscal
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Operacao_Fiscal, value)
+        End Set
+    End Property
+
+    Private _PIS_COFINS_CST As Decimal
+    Public Property PIS_COFINS_CST As Decimal
+        Get
+            Return _PIS_COFINS_CST
+        End Get
+        Set(value As Decimal)
+            SetProperty(_PIS_COFINS_CST, value)
+        End Set
+    End Property
+
+    Private _PIS_COFINS_CST_Servico As Decimal
+    Public Property PIS_COFINS_CST_Servico As Decimal
+        Get
+            Return _PIS_COFINS_CST_Servico
+        End Get
+        Set(value As Decimal)
+            SetProperty(_PIS_COFINS_CST_Servico, value)
+        End Set
+    End Property
+
+    Private _PIS_Percentual_Norm As Decimal
+    Public Property PIS_Percentual_Norm As Decimal
+        Get
+            Return _PIS_Percentual_Norm
+        End Get
+        Set(value As Decimal)
+            SetProperty(_PIS_Percentual_Norm, value)
+        End Set
+    End Property
+
+    Private _PIS_Percentual_Norm_Servico As Decimal
+    Public Property PIS_Percentual_Norm_Servico As Decimal
+        Get
+            Return _PIS_Percentual_Norm_Servico
+        End Get
+        Set(value As Decimal)
+            SetProperty(_PIS_Percentual_Norm_Servico, value)
+        End Set
+    End Property
+
+    Private _Padrao_Cadastro_Filiais_Ticket As String
+    Public Property Padrao_Cadastro_Filiais_Ticket As String
+        Get
+            Return _Padrao_Cadastro_Filiais_Ticket
+        End Get
+        Set(value As String)
+            SetProperty(_Padrao_Cadastro_Filiais_Ticket, value)
+        End Set
+    End Property
+
+    Private _Permite_Nota As Boolean
+    Public Property Permite_Nota As Boolean
+        Get
+            Return _Permite_Nota
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Permite_Nota, value)
+        End Set
+    End Property
+
+    Private _S_Processa_Servico As String
+    Public Property S_Processa_Servico As String
+        Get
+            Return _S_Processa_Servico
+        End Get
+        Set(value As String)
+            SetProperty(_S_Processa_Servico, value)
+        End Set
+    End Property
+
+    Private _Series_Tela_Expedicao As String
+    Public Property Series_Tela_Expedicao As String
+        Get
+            Return _Series_Tela_Expedicao
+        End Get
+        Set(value As String)
+            SetProperty(_Series_Tela_Expedicao, value)
+        End Set
+    End Property
+
+    Private _Serv_PIS_COFINS_CSLL_Valor_Minimo As Decimal
+    Public Property Serv_PIS_COFINS_CSLL_Valor_Minimo As Decimal
+        Get
+            Return _Serv_PIS_COFINS_CSLL_Valor_Minimo
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Serv_PIS_COFINS_CSLL_Valor_Minimo, value)
+        End Set
+    End Property
+
+    Private _Ticket_Efetivado As String
+    Public Property Ticket_Efetivado As String
+        Get
+            Return _Ticket_Efetivado
+        End Get
+        Set(value As String)
+            SetProperty(_Ticket_Efetivado, value)
+        End Set
+    End Property
+
     Private _Tipo As String
     Public Property Tipo As String
         Get
@@ -106,13 +526,33 @@ Public Class Operacoes
         End Set
     End Property
 
-    Private _Tipo_Operacao As String
-    Public Property Tipo_Operacao As String
+    Private _Tipo_E_Requisicao_Material As String
+    Public Property Tipo_E_Requisicao_Material As String
         Get
-            Return _Tipo_Operacao
+            Return _Tipo_E_Requisicao_Material
         End Get
         Set(value As String)
-            SetProperty(_Tipo_Operacao, value)
+            SetProperty(_Tipo_E_Requisicao_Material, value)
+        End Set
+    End Property
+
+    Private _Usar_CSOSN As Boolean
+    Public Property Usar_CSOSN As Boolean
+        Get
+            Return _Usar_CSOSN
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Usar_CSOSN, value)
+        End Set
+    End Property
+
+    Private _Usar_Seguinte_Modelo_Ticket As Boolean
+    Public Property Usar_Seguinte_Modelo_Ticket As Boolean
+        Get
+            Return _Usar_Seguinte_Modelo_Ticket
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Usar_Seguinte_Modelo_Ticket, value)
         End Set
     End Property
 

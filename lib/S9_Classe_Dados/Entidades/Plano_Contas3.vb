@@ -26,6 +26,56 @@ Public Class Plano_Contas3
         End Set
     End Property
 
+    Private _Codigo_Plano_Contas1 As String
+    Public Property Codigo_Plano_Contas1 As String
+        Get
+            Return _Codigo_Plano_Contas1
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_Plano_Contas1, value)
+        End Set
+    End Property
+
+    Private _Codigo_Plano_Contas2 As String
+    Public Property Codigo_Plano_Contas2 As String
+        Get
+            Return _Codigo_Plano_Contas2
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_Plano_Contas2, value)
+        End Set
+    End Property
+
+    Private _Fixo As String
+    Public Property Fixo As String
+        Get
+            Return _Fixo
+        End Get
+        Set(value As String)
+            SetProperty(_Fixo, value)
+        End Set
+    End Property
+
+    Private _Inativo As Boolean
+    Public Property Inativo As Boolean
+        Get
+            Return _Inativo
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Inativo, value)
+        End Set
+    End Property
+
+    Private _Nao_Mostrar_Relatorio As String
+    Public Property Nao_Mostrar_Relatorio As String
+        Get
+            Return _Nao_Mostrar_Relatorio
+        End Get
+        Set(value As String)
+            SetProperty(_Nao_Mostrar_Relatorio, value)
+        End Set
+    End Property
+
     Private _Nome As String
     Public Property Nome As String
         Get
@@ -33,6 +83,36 @@ Public Class Plano_Contas3
         End Get
         Set(value As String)
             SetProperty(_Nome, value)
+        End Set
+    End Property
+
+    Private _Nome_Plano_Contas1 As String
+    Public Property Nome_Plano_Contas1 As String
+        Get
+            Return _Nome_Plano_Contas1
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Plano_Contas1, value)
+        End Set
+    End Property
+
+    Private _Nome_Plano_Contas2 As String
+    Public Property Nome_Plano_Contas2 As String
+        Get
+            Return _Nome_Plano_Contas2
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Plano_Contas2, value)
+        End Set
+    End Property
+
+    Private _Plano_Contas2 As String
+    Public Property Plano_Contas2 As String
+        Get
+            Return _Plano_Contas2
+        End Get
+        Set(value As String)
+            SetProperty(_Plano_Contas2, value)
         End Set
     End Property
 

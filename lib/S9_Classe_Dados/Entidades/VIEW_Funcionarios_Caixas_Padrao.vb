@@ -1,3 +1,4 @@
+Imports System.ComponentModel.DataAnnotations.Schema
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
@@ -16,12 +17,13 @@ Public Class VIEW_Funcionarios_Caixas_Padrao
         End Set
     End Property
 
-    Private _Associacao_Caixa As String
-    Public Property Associacao_Caixa As String
+    Private _Associacao_Caixa As Object
+    <NotMapped>
+    Public Property Associacao_Caixa As Object
         Get
             Return _Associacao_Caixa
         End Get
-        Set(value As String)
+        Set(value As Object)
             SetProperty(_Associacao_Caixa, value)
         End Set
     End Property

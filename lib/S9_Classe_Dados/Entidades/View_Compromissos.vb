@@ -16,22 +16,22 @@ Public Class View_Compromissos
         End Set
     End Property
 
-    Private _Hora_Final_TimeSpan As Date?
-    Public Property Hora_Final_TimeSpan As Date?
+    Private _Hora_Final_TimeSpan As TimeSpan?
+    Public Property Hora_Final_TimeSpan As TimeSpan?
         Get
             Return _Hora_Final_TimeSpan
         End Get
-        Set(value As Date?)
+        Set(value As TimeSpan?)
             SetProperty(_Hora_Final_TimeSpan, value)
         End Set
     End Property
 
-    Private _Hora_Inicial_TimeSpan As Date?
-    Public Property Hora_Inicial_TimeSpan As Date?
+    Private _Hora_Inicial_TimeSpan As TimeSpan?
+    Public Property Hora_Inicial_TimeSpan As TimeSpan?
         Get
             Return _Hora_Inicial_TimeSpan
         End Get
-        Set(value As Date?)
+        Set(value As TimeSpan?)
             SetProperty(_Hora_Inicial_TimeSpan, value)
         End Set
     End Property

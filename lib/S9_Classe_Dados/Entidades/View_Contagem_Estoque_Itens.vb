@@ -1,3 +1,4 @@
+Imports System.Collections.ObjectModel
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
@@ -46,22 +47,22 @@ Public Class View_Contagem_Estoque_Itens
         End Set
     End Property
 
-    Private _NContagem_Estoque_Itens_Lotes As Decimal
-    Public Property NContagem_Estoque_Itens_Lotes As Decimal
+    Private _NContagem_Estoque_Itens_Lotes As ICollection(Of Contagem_Estoque_Itens_Lotes) = New ObservableCollection(Of Contagem_Estoque_Itens_Lotes)
+    Public Property NContagem_Estoque_Itens_Lotes As ICollection(Of Contagem_Estoque_Itens_Lotes)
         Get
             Return _NContagem_Estoque_Itens_Lotes
         End Get
-        Set(value As Decimal)
+        Set(value As ICollection(Of Contagem_Estoque_Itens_Lotes))
             SetProperty(_NContagem_Estoque_Itens_Lotes, value)
         End Set
     End Property
 
-    Private _NContagem_Estoque_Itens_Series As Decimal
-    Public Property NContagem_Estoque_Itens_Series As Decimal
+    Private _NContagem_Estoque_Itens_Series As ICollection(Of Contagem_Estoque_Itens_Series) = New ObservableCollection(Of Contagem_Estoque_Itens_Series)
+    Public Property NContagem_Estoque_Itens_Series As ICollection(Of Contagem_Estoque_Itens_Series)
         Get
             Return _NContagem_Estoque_Itens_Series
         End Get
-        Set(value As Decimal)
+        Set(value As ICollection(Of Contagem_Estoque_Itens_Series))
             SetProperty(_NContagem_Estoque_Itens_Series, value)
         End Set
     End Property

@@ -16,6 +16,16 @@ Public Class View_Funcionarios_Tab_Bloqueadas_Tabelas_Preco
         End Set
     End Property
 
+    Private _Inativo As Boolean
+    Public Property Inativo As Boolean
+        Get
+            Return _Inativo
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Inativo, value)
+        End Set
+    End Property
+
     Private _Nome As String
     Public Property Nome As String
         Get
@@ -23,6 +33,26 @@ Public Class View_Funcionarios_Tab_Bloqueadas_Tabelas_Preco
         End Get
         Set(value As String)
             SetProperty(_Nome, value)
+        End Set
+    End Property
+
+    Private _Ordem_Funcionario As Integer
+    Public Property Ordem_Funcionario As Integer
+        Get
+            Return _Ordem_Funcionario
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Funcionario, value)
+        End Set
+    End Property
+
+    Private _Remarcar_Preco As Decimal
+    Public Property Remarcar_Preco As Decimal
+        Get
+            Return _Remarcar_Preco
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Remarcar_Preco, value)
         End Set
     End Property
 

@@ -17,23 +17,13 @@ Public Class View_Mensagens
         End Set
     End Property
 
-    Private _Foto_Funcionario As Byte()
-    Public Property Foto_Funcionario As Byte()
+    Private _Foto_Funcionario As String
+    Public Property Foto_Funcionario As String
         Get
             Return _Foto_Funcionario
         End Get
-        Set(value As Byte())
-            SetProperty(_Foto_Funcionario, value)
-        End Set
-    End Property
-
-    Private _Informacoes_Mensagem_Usuario_Logado As String
-    Public Property Informacoes_Mensagem_Usuario_Logado As String
-        Get
-            Return _Informacoes_Mensagem_Usuario_Logado
-        End Get
         Set(value As String)
-            SetProperty(_Informacoes_Mensagem_Usuario_Logado, value)
+            SetProperty(_Foto_Funcionario, value)
         End Set
     End Property
 
@@ -75,6 +65,16 @@ Public Class View_Mensagens
         Set(value As ICollection(Of View_Mensagens_Funcionarios))
             SetProperty(_View_Mensagens_Funcionarios, value)
         End Set
+    End Property
+
+    ''' <summary>The copy of the message of the logged-in employee (folder, read, marked).</summary>
+    Public ReadOnly Property Informacoes_Mensagem_Usuario_Logado As View_Mensagens_Funcionarios
+        Get
+            Dim Usuario = S9_Ambiente.Ambiente.Usuario_Atual.Instancia
+            If Usuario Is Nothing OrElse NView_Mensagens_Funcionarios Is Nothing Then Return Nothing
+            Dim Ordem_Usuario As Integer = CInt(Usuario.Ordem)
+            Return NView_Mensagens_Funcionarios.FirstOrDefault(Function(F) F.Ordem_Funcionario = Ordem_Usuario)
+        End Get
     End Property
 
 End Class

@@ -36,23 +36,43 @@ Public Class View_Mensagens_Funcionarios
         End Set
     End Property
 
-    Private _Foto_Funcionario As Byte()
-    Public Property Foto_Funcionario As Byte()
+    Private _Foto_Funcionario As String
+    Public Property Foto_Funcionario As String
         Get
             Return _Foto_Funcionario
         End Get
-        Set(value As Byte())
+        Set(value As String)
             SetProperty(_Foto_Funcionario, value)
         End Set
     End Property
 
-    Private _Foto_Imagem As Byte()
-    Public Property Foto_Imagem As Byte()
+    Private _Foto_Imagem As String
+    Public Property Foto_Imagem As String
         Get
             Return _Foto_Imagem
         End Get
-        Set(value As Byte())
+        Set(value As String)
             SetProperty(_Foto_Imagem, value)
+        End Set
+    End Property
+
+    Private _Lida As Boolean
+    Public Property Lida As Boolean
+        Get
+            Return _Lida
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Lida, value)
+        End Set
+    End Property
+
+    Private _Marcada As Boolean
+    Public Property Marcada As Boolean
+        Get
+            Return _Marcada
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Marcada, value)
         End Set
     End Property
 

@@ -56,12 +56,12 @@ Public Class View_Movimento_Prod_Serv
         End Set
     End Property
 
-    Private _Foto_Produto As Byte()
-    Public Property Foto_Produto As Byte()
+    Private _Foto_Produto As String
+    Public Property Foto_Produto As String
         Get
             Return _Foto_Produto
         End Get
-        Set(value As Byte())
+        Set(value As String)
             SetProperty(_Foto_Produto, value)
         End Set
     End Property

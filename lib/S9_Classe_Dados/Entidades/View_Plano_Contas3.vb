@@ -16,6 +16,16 @@ Public Class View_Plano_Contas3
         End Set
     End Property
 
+    Private _Codigo As String
+    Public Property Codigo As String
+        Get
+            Return _Codigo
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo, value)
+        End Set
+    End Property
+
     Private _Rec_Desp As String
     Public Property Rec_Desp As String
         Get

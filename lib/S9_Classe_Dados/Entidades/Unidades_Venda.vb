@@ -1,0 +1,29 @@
+Imports JaltaRio_Classe_Dados
+
+''' <summary>
+''' Row of the table Unidades_Venda.
+''' </summary>
+Public Class Unidades_Venda
+    Inherits BindableBase
+
+    Private _Ordem As Integer
+    Public Property Ordem As Integer
+        Get
+            Return _Ordem
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem, value)
+        End Set
+    End Property
+
+    Private _Nome As String
+    Public Property Nome As String
+        Get
+            Return _Nome
+        End Get
+        Set(value As String)
+            SetProperty(_Nome, value)
+        End Set
+    End Property
+
+End Class
