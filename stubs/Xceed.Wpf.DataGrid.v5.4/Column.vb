@@ -112,18 +112,35 @@ Public Class Column
     Protected Overrides Function GenerateEditingElement(cell As DataGridCell, dataItem As Object) As FrameworkElement
         If [ReadOnly] Then Return Nova_Celula(CellContentTemplate, False)
         If CellEditor IsNot Nothing AndAlso CellEditor.EditTemplate IsNot Nothing Then Return Nova_Celula(CellEditor.EditTemplate, True)
+        ' A content template without an editor edits through its own controls (e.g. a two-way check box).
+        If CellContentTemplate IsNot Nothing Then Return Nova_Celula(CellContentTemplate, False)
 
-        ' Without an editor the value is typed as text.
+        ' A plain field is typed as text.
         Dim Texto As New TextBox With {.VerticalContentAlignment = VerticalContentAlignment, .BorderThickness = New Thickness(0)}
         Dim Ligacao = Ligacao_Campo(True)
         If Ligacao IsNot Nothing Then BindingOperations.SetBinding(Texto, TextBox.TextProperty, Ligacao)
         Return Texto
     End Function
 
+    ''' <summary>The keyboard goes to the first control of the editor once it is laid out.</summary>
     Protected Overrides Function PrepareCellForEdit(editingElement As FrameworkElement, editingEventArgs As RoutedEventArgs) As Object
-        editingElement.Dispatcher.BeginInvoke(Sub() editingElement.MoveFocus(New System.Windows.Input.TraversalRequest(System.Windows.Input.FocusNavigationDirection.First)),
-                                              Threading.DispatcherPriority.Input)
-        If TypeOf editingElement Is TextBox Then DirectCast(editingElement, TextBox).SelectAll()
+        editingElement.Dispatcher.BeginInvoke(
+            Sub()
+                Dim Alvo = Primeiro_Focavel(editingElement)
+                If Alvo Is Nothing Then Exit Sub
+                Alvo.Focus()
+                If TypeOf Alvo Is TextBox Then DirectCast(Alvo, TextBox).SelectAll()
+            End Sub, Threading.DispatcherPriority.Loaded)
+        Return Nothing
+    End Function
+
+    Private Shared Function Primeiro_Focavel(Elemento As DependencyObject) As UIElement
+        Dim Controle = TryCast(Elemento, UIElement)
+        If Controle IsNot Nothing AndAlso Controle.Focusable AndAlso Controle.IsEnabled AndAlso Controle.IsVisible Then Return Controle
+        For Indice = 0 To VisualTreeHelper.GetChildrenCount(Elemento) - 1
+            Dim Achado = Primeiro_Focavel(VisualTreeHelper.GetChild(Elemento, Indice))
+            If Achado IsNot Nothing Then Return Achado
+        Next
         Return Nothing
     End Function
 
