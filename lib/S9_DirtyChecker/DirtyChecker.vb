@@ -274,7 +274,7 @@ Public Class DirtyChecker
             If TypeOf L Is DataGrid Then
                 AddHandler DirectCast(L, DataGrid).CellEditEnding,
                     Sub(s, a)
-                        If a.Cancel OrElse Pausado OrElse Not Ativo Then Exit Sub
+                        If a.Cancel OrElse a.EditAction <> DataGridEditAction.Commit OrElse Pausado OrElse Not Ativo Then Exit Sub
                         _Forcado = True
                         Definir(True)
                     End Sub

@@ -527,16 +527,18 @@ Public Class Dialogo
         Return D._Conclusao.Task
     End Function
 
-    ''' <summary>Asks a yes/no question; "Não" is the default answer. The additional text goes under the question.</summary>
-    Public Shared Function Exibir_Pergunta(Tela_Raiz As UIElement, Tela_Em_Si As UIElement, Titulo As String, Mensagem As String,
-                                           Optional Foco As Object = Nothing,
-                                           Optional II_Texto_Adicional As String = "",
-                                           Optional CallBack As CallBack_Opcional = Nothing) As Dialogo
+    ''' <summary>Asks a yes/no question ("Não" is the default answer) and completes with True when the answer is "Sim".
+    ''' The additional text goes under the question.</summary>
+    Public Shared Async Function Exibir_Pergunta(Tela_Raiz As UIElement, Tela_Em_Si As UIElement, Titulo As String, Mensagem As String,
+                                                 Optional Foco As Object = Nothing,
+                                                 Optional II_Texto_Adicional As String = "") As Task(Of Boolean)
         Dim Texto_Completo As String = Mensagem
         If Not String.IsNullOrEmpty(II_Texto_Adicional) Then Texto_Completo &= Environment.NewLine & Environment.NewLine & II_Texto_Adicional
-        Return New Dialogo(Tela_Raiz, Tela_Em_Si, Titulo, Texto_Completo, New String() {"Sim", "Não"},
-                           New String() {"Estilo_Botao_Apagar", "Estilo_Botao_Busca"}, False, "Não",
-                           Tamanhos_Dialogo_Modal.Medio, Nothing, Foco, CallBack:=CallBack)
+        Dim Pergunta As New Dialogo(Tela_Raiz, Tela_Em_Si, Titulo, Texto_Completo, New String() {"Sim", "Não"},
+                                    New String() {"Estilo_Botao_Apagar", "Estilo_Botao_Busca"}, False, "Não",
+                                    Tamanhos_Dialogo_Modal.Medio, Nothing, Foco)
+        Dim Resposta As Dialogo_Concluido_EventArgs = Await Pergunta._Conclusao.Task
+        Return Resposta.Botao_Clicado = "Sim"
     End Function
 
     ''' <summary>Shows an exception's message as an error dialog.</summary>
@@ -556,7 +558,12 @@ Public Class Dialogo
     ''' <summary>Puts the dialog over Tela_Raiz (again, if it was closed).</summary>
     Public Sub Exibir()
         _Concluido = False
-        Modulo_Animacoes.Exibir_Tela(Me, _Tela_Raiz, _Tela_Em_Si, True, If(_Animar, 150, 0), 0, False, Nothing, Nothing, False, _Botao_Inicial)
+        If Modulo_Animacoes.Localiza_Painel(_Tela_Raiz) Is Nothing AndAlso _Tela_Em_Si Is Nothing Then
+            ' No screen to show it in: it goes over the active window.
+            Modulo_Animacoes.Exibir_Sobre(Me, Nothing, If(_Animar, 150, 0))
+        Else
+            Modulo_Animacoes.Exibir_Tela(Me, _Tela_Raiz, _Tela_Em_Si, True, If(_Animar, 150, 0), 0, False, Nothing, Nothing, False, _Botao_Inicial)
+        End If
     End Sub
 
     Private Sub Montar(Estilos As List(Of String), Alinhamento As TextAlignment, Estilo_Borda As String,
