@@ -60,6 +60,15 @@ Public Class Regras_Campos_Testes
     End Sub
 
     <Fact>
+    Public Sub Sim_E_Nao_Escritos_De_Varios_Jeitos_No_XAML()
+        Assert.True(Regras_Validacao.Eh_Verdadeiro("Sim"))
+        Assert.True(Regras_Validacao.Eh_Verdadeiro("Visible"))
+        Assert.True(Regras_Validacao.Eh_Verdadeiro(True))
+        Assert.False(Regras_Validacao.Eh_Verdadeiro("Nao"))
+        Assert.False(Regras_Validacao.Eh_Verdadeiro(Nothing))
+    End Sub
+
+    <Fact>
     Public Sub Data_Completa_O_Que_Falta_Com_A_Referencia_E_Recusa_Data_Invalida()
         Dim Hoje As New Date(2024, 3, 15)
         Assert.Equal(New Date?(New Date(2024, 3, 5)), Regras_Data.Converter("5", Hoje, Brasil))

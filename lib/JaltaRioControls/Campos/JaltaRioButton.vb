@@ -47,6 +47,20 @@ Public Class JaltaRioButton
         JaltaRio_Funcoes.Extensoes_Opacidade.Ocultar(Me, Tempo, Atraso)
     End Sub
 
+    ''' <summary>Sem outro conteúdo, o botão mostra a imagem (figura ou caminho) dada em Imagem.</summary>
+    Friend Sub Mostrar_Imagem(Valor As Object)
+        If Content IsNot Nothing AndAlso Not TypeOf Content Is Image Then Return
+        Dim Figura As ImageSource = TryCast(Valor, ImageSource)
+        If Figura Is Nothing AndAlso TypeOf Valor Is String AndAlso CStr(Valor) <> "" Then
+            Try
+                Figura = CType(New ImageSourceConverter().ConvertFromString(CStr(Valor)), ImageSource)
+            Catch ex As Exception When TypeOf ex Is IO.IOException OrElse TypeOf ex Is UriFormatException OrElse TypeOf ex Is NotSupportedException
+                Figura = Nothing
+            End Try
+        End If
+        Content = If(Figura Is Nothing, Nothing, New Image With {.Source = Figura, .Stretch = Stretch.Uniform})
+    End Sub
+
     #Region "Propriedades das telas"
     ' Valores que as telas definem no XAML; os estilos e modelos do controle os leem.
 
@@ -140,7 +154,7 @@ Public Class JaltaRioButton
         End Set
     End Property
 
-    Public Shared ReadOnly ImagemProperty As DependencyProperty = DependencyProperty.Register("Imagem", GetType(Object), GetType(JaltaRioButton))
+    Public Shared ReadOnly ImagemProperty As DependencyProperty = DependencyProperty.Register("Imagem", GetType(Object), GetType(JaltaRioButton), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioButton).Mostrar_Imagem(e.NewValue)))
     Public Property Imagem As Object
         Get
             Return CType(GetValue(ImagemProperty), Object)

@@ -157,12 +157,12 @@ Public Class JaltaRioCheckBox
         End Set
     End Property
 
-    Public Shared ReadOnly SomenteLeituraProperty As DependencyProperty = DependencyProperty.Register("SomenteLeitura", GetType(Boolean), GetType(JaltaRioCheckBox))
-    Public Property SomenteLeitura As Boolean
+    Public Shared ReadOnly SomenteLeituraProperty As DependencyProperty = DependencyProperty.Register("SomenteLeitura", GetType(Object), GetType(JaltaRioCheckBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, CheckBox).IsHitTestVisible = Not Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
+    Public Property SomenteLeitura As Object
         Get
-            Return CType(GetValue(SomenteLeituraProperty), Boolean)
+            Return CType(GetValue(SomenteLeituraProperty), Object)
         End Get
-        Set(value As Boolean)
+        Set(value As Object)
             SetValue(SomenteLeituraProperty, value)
         End Set
     End Property
@@ -257,7 +257,7 @@ Public Class JaltaRioCheckBox
         End Set
     End Property
 
-    Public Shared ReadOnly Texto_DisplayProperty As DependencyProperty = DependencyProperty.Register("Texto_Display", GetType(String), GetType(JaltaRioCheckBox))
+    Public Shared ReadOnly Texto_DisplayProperty As DependencyProperty = DependencyProperty.Register("Texto_Display", GetType(String), GetType(JaltaRioCheckBox), New PropertyMetadata(Nothing, Sub(d, e) If CType(d, CheckBox).Content Is Nothing Then CType(d, CheckBox).Content = e.NewValue))
     Public Property Texto_Display As String
         Get
             Return CType(GetValue(Texto_DisplayProperty), String)
@@ -277,7 +277,7 @@ Public Class JaltaRioCheckBox
         End Set
     End Property
 
-    Public Shared ReadOnly TextoProperty As DependencyProperty = DependencyProperty.Register("Texto", GetType(String), GetType(JaltaRioCheckBox))
+    Public Shared ReadOnly TextoProperty As DependencyProperty = DependencyProperty.Register("Texto", GetType(String), GetType(JaltaRioCheckBox), New PropertyMetadata(Nothing, Sub(d, e) If CType(d, CheckBox).Content Is Nothing Then CType(d, CheckBox).Content = e.NewValue))
     Public Property Texto As String
         Get
             Return CType(GetValue(TextoProperty), String)
@@ -287,7 +287,7 @@ Public Class JaltaRioCheckBox
         End Set
     End Property
 
-    Public Shared ReadOnly LabelProperty As DependencyProperty = DependencyProperty.Register("Label", GetType(String), GetType(JaltaRioCheckBox))
+    Public Shared ReadOnly LabelProperty As DependencyProperty = DependencyProperty.Register("Label", GetType(String), GetType(JaltaRioCheckBox), New PropertyMetadata(Nothing, Sub(d, e) If CType(d, CheckBox).Content Is Nothing Then CType(d, CheckBox).Content = e.NewValue))
     Public Property Label As String
         Get
             Return CType(GetValue(LabelProperty), String)
@@ -567,7 +567,7 @@ Public Class JaltaRioCheckBox
         End Set
     End Property
 
-    Public Shared ReadOnly CheckBoxTextoProperty As DependencyProperty = DependencyProperty.Register("CheckBoxTexto", GetType(String), GetType(JaltaRioCheckBox))
+    Public Shared ReadOnly CheckBoxTextoProperty As DependencyProperty = DependencyProperty.Register("CheckBoxTexto", GetType(String), GetType(JaltaRioCheckBox), New PropertyMetadata(Nothing, Sub(d, e) If CType(d, CheckBox).Content Is Nothing Then CType(d, CheckBox).Content = e.NewValue))
     Public Property CheckBoxTexto As String
         Get
             Return CType(GetValue(CheckBoxTextoProperty), String)

@@ -492,7 +492,7 @@ Public Class JaltaRioComboBox
         End Set
     End Property
 
-    Public Shared ReadOnly LabelProperty As DependencyProperty = DependencyProperty.Register("Label", GetType(String), GetType(JaltaRioComboBox))
+    Public Shared ReadOnly LabelProperty As DependencyProperty = DependencyProperty.Register("Label", GetType(String), GetType(JaltaRioComboBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioComboBox).Titulo = Convert.ToString(e.NewValue)))
     Public Property Label As String
         Get
             Return CType(GetValue(LabelProperty), String)
@@ -522,7 +522,7 @@ Public Class JaltaRioComboBox
         End Set
     End Property
 
-    Public Shared ReadOnly CaptionProperty As DependencyProperty = DependencyProperty.Register("Caption", GetType(String), GetType(JaltaRioComboBox))
+    Public Shared ReadOnly CaptionProperty As DependencyProperty = DependencyProperty.Register("Caption", GetType(String), GetType(JaltaRioComboBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioComboBox).Titulo = Convert.ToString(e.NewValue)))
     Public Property Caption As String
         Get
             Return CType(GetValue(CaptionProperty), String)
@@ -692,7 +692,7 @@ Public Class JaltaRioComboBox
         End Set
     End Property
 
-    Public Shared ReadOnly ST_TituloProperty As DependencyProperty = DependencyProperty.Register("ST_Titulo", GetType(String), GetType(JaltaRioComboBox))
+    Public Shared ReadOnly ST_TituloProperty As DependencyProperty = DependencyProperty.Register("ST_Titulo", GetType(String), GetType(JaltaRioComboBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioComboBox).Titulo = Convert.ToString(e.NewValue)))
     Public Property ST_Titulo As String
         Get
             Return CType(GetValue(ST_TituloProperty), String)
@@ -1792,12 +1792,12 @@ Public Class JaltaRioComboBox
         End Set
     End Property
 
-    Public Shared ReadOnly ObrigatorioProperty As DependencyProperty = DependencyProperty.Register("Obrigatorio", GetType(Boolean), GetType(JaltaRioComboBox))
-    Public Property Obrigatorio As Boolean
+    Public Shared ReadOnly ObrigatorioProperty As DependencyProperty = DependencyProperty.Register("Obrigatorio", GetType(Object), GetType(JaltaRioComboBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioComboBox).Campo_Obrigatorio = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
+    Public Property Obrigatorio As Object
         Get
-            Return CType(GetValue(ObrigatorioProperty), Boolean)
+            Return CType(GetValue(ObrigatorioProperty), Object)
         End Get
-        Set(value As Boolean)
+        Set(value As Object)
             SetValue(ObrigatorioProperty, value)
         End Set
     End Property
@@ -2112,7 +2112,7 @@ Public Class JaltaRioComboBox
         End Set
     End Property
 
-    Public Shared ReadOnly Text_TituloProperty As DependencyProperty = DependencyProperty.Register("Text_Titulo", GetType(String), GetType(JaltaRioComboBox))
+    Public Shared ReadOnly Text_TituloProperty As DependencyProperty = DependencyProperty.Register("Text_Titulo", GetType(String), GetType(JaltaRioComboBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioComboBox).Titulo = Convert.ToString(e.NewValue)))
     Public Property Text_Titulo As String
         Get
             Return CType(GetValue(Text_TituloProperty), String)

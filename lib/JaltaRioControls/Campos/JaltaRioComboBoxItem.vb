@@ -54,17 +54,17 @@ Public Class JaltaRioComboBoxItem
         End Set
     End Property
 
-    Public Shared ReadOnly SelecionadoProperty As DependencyProperty = DependencyProperty.Register("Selecionado", GetType(Boolean), GetType(JaltaRioComboBoxItem))
-    Public Property Selecionado As Boolean
+    Public Shared ReadOnly SelecionadoProperty As DependencyProperty = DependencyProperty.Register("Selecionado", GetType(Object), GetType(JaltaRioComboBoxItem), New PropertyMetadata(Nothing, Sub(d, e) CType(d, ComboBoxItem).IsSelected = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
+    Public Property Selecionado As Object
         Get
-            Return CType(GetValue(SelecionadoProperty), Boolean)
+            Return CType(GetValue(SelecionadoProperty), Object)
         End Get
-        Set(value As Boolean)
+        Set(value As Object)
             SetValue(SelecionadoProperty, value)
         End Set
     End Property
 
-    Public Shared ReadOnly ConteudoProperty As DependencyProperty = DependencyProperty.Register("Conteudo", GetType(String), GetType(JaltaRioComboBoxItem))
+    Public Shared ReadOnly ConteudoProperty As DependencyProperty = DependencyProperty.Register("Conteudo", GetType(String), GetType(JaltaRioComboBoxItem), New PropertyMetadata(Nothing, Sub(d, e) CType(d, ComboBoxItem).Content = e.NewValue))
     Public Property Conteudo As String
         Get
             Return CType(GetValue(ConteudoProperty), String)

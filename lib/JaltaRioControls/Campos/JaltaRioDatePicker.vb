@@ -36,6 +36,7 @@ Public Class JaltaRioDatePicker
 
     Public Shared ReadOnly Data_SelecionadaProperty As DependencyProperty = DependencyProperty.Register("Data_Selecionada", GetType(Date?), GetType(JaltaRioDatePicker), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Data_Mudou))
     Public Shared ReadOnly SelectedDateProperty As DependencyProperty = DependencyProperty.Register("SelectedDate", GetType(Date?), GetType(JaltaRioDatePicker), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Data_Mudou))
+    Public Shared ReadOnly DataProperty As DependencyProperty = DependencyProperty.Register("Data", GetType(Date?), GetType(JaltaRioDatePicker), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Data_Mudou))
     Public Shared ReadOnly SelectedDateFormatProperty As DependencyProperty = DependencyProperty.Register("SelectedDateFormat", GetType(DatePickerFormat), GetType(JaltaRioDatePicker), New PropertyMetadata(DatePickerFormat.Short, AddressOf Formato_Mudou))
 
     ''' <summary>Data do campo (Nothing quando em branco).</summary>
@@ -58,6 +59,16 @@ Public Class JaltaRioDatePicker
         End Set
     End Property
 
+    ''' <summary>A mesma data, com o nome que parte das telas liga.</summary>
+    Public Property Data As Date?
+        Get
+            Return CType(GetValue(DataProperty), Date?)
+        End Get
+        Set(value As Date?)
+            SetValue(DataProperty, value)
+        End Set
+    End Property
+
     Public Property SelectedDateFormat As DatePickerFormat
         Get
             Return CType(GetValue(SelectedDateFormatProperty), DatePickerFormat)
@@ -70,11 +81,10 @@ Public Class JaltaRioDatePicker
     Private Shared Sub Data_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
         Dim Campo As JaltaRioDatePicker = CType(d, JaltaRioDatePicker)
         Dim Nova As Date? = CType(e.NewValue, Date?)
-        Dim Outra As DependencyProperty = If(e.Property Is Data_SelecionadaProperty, SelectedDateProperty, Data_SelecionadaProperty)
-        If Not Nullable.Equals(CType(Campo.GetValue(Outra), Date?), Nova) Then
-            Campo.SetCurrentValue(Outra, Nova)
-            Return
-        End If
+        For Each Outra As DependencyProperty In {Data_SelecionadaProperty, SelectedDateProperty, DataProperty}
+            If Outra IsNot e.Property AndAlso Not Nullable.Equals(CType(Campo.GetValue(Outra), Date?), Nova) Then Campo.SetCurrentValue(Outra, Nova)
+        Next
+        If e.Property IsNot Data_SelecionadaProperty Then Return
         If Not Campo._Atualizando Then Campo.Mostrar_Data()
         Campo.RaiseEvent(New RoutedEventArgs(Data_Selecionada_ChangedEvent, Campo))
     End Sub
@@ -244,16 +254,6 @@ Public Class JaltaRioDatePicker
         End Get
         Set(value As String)
             SetValue(Data_TipoProperty, value)
-        End Set
-    End Property
-
-    Public Shared ReadOnly DataProperty As DependencyProperty = DependencyProperty.Register("Data", GetType(Object), GetType(JaltaRioDatePicker))
-    Public Property Data As Object
-        Get
-            Return CType(GetValue(DataProperty), Object)
-        End Get
-        Set(value As Object)
-            SetValue(DataProperty, value)
         End Set
     End Property
 

@@ -4,7 +4,7 @@ Public Class JaltaRioGridBorda
     #Region "Propriedades das telas"
     ' Valores que as telas definem no XAML; os estilos e modelos do controle os leem.
 
-    Public Shared ReadOnly Cor_FundoProperty As DependencyProperty = DependencyProperty.Register("Cor_Fundo", GetType(String), GetType(JaltaRioGridBorda))
+    Public Shared ReadOnly Cor_FundoProperty As DependencyProperty = DependencyProperty.Register("Cor_Fundo", GetType(String), GetType(JaltaRioGridBorda), New PropertyMetadata(Nothing, Sub(d, e) If e.NewValue IsNot Nothing Then CType(d, Border).Background = CType(New BrushConverter().ConvertFromString(CStr(e.NewValue)), Brush)))
     Public Property Cor_Fundo As String
         Get
             Return CType(GetValue(Cor_FundoProperty), String)
@@ -14,12 +14,12 @@ Public Class JaltaRioGridBorda
         End Set
     End Property
 
-    Public Shared ReadOnly Espessura_BordaProperty As DependencyProperty = DependencyProperty.Register("Espessura_Borda", GetType(Integer), GetType(JaltaRioGridBorda))
-    Public Property Espessura_Borda As Integer
+    Public Shared ReadOnly Espessura_BordaProperty As DependencyProperty = DependencyProperty.Register("Espessura_Borda", GetType(Object), GetType(JaltaRioGridBorda), New PropertyMetadata(Nothing, Sub(d, e) If IsNumeric(e.NewValue) Then CType(d, Border).BorderThickness = New Thickness(CDbl(e.NewValue))))
+    Public Property Espessura_Borda As Object
         Get
-            Return CType(GetValue(Espessura_BordaProperty), Integer)
+            Return CType(GetValue(Espessura_BordaProperty), Object)
         End Get
-        Set(value As Integer)
+        Set(value As Object)
             SetValue(Espessura_BordaProperty, value)
         End Set
     End Property

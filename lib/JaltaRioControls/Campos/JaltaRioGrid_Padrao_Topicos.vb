@@ -4,7 +4,7 @@ Public Class JaltaRioGrid_Padrao_Topicos
     #Region "Propriedades das telas"
     ' Valores que as telas definem no XAML; os estilos e modelos do controle os leem.
 
-    Public Shared ReadOnly TextProperty As DependencyProperty = DependencyProperty.Register("Text", GetType(String), GetType(JaltaRioGrid_Padrao_Topicos))
+    Public Shared ReadOnly TextProperty As DependencyProperty = DependencyProperty.Register("Text", GetType(String), GetType(JaltaRioGrid_Padrao_Topicos), New PropertyMetadata(Nothing, Sub(d, e) CType(d, ContentControl).Content = e.NewValue))
     Public Property Text As String
         Get
             Return CType(GetValue(TextProperty), String)

@@ -28,7 +28,7 @@ Public Class JaltaRioImage
     #Region "Propriedades das telas"
     ' Valores que as telas definem no XAML; os estilos e modelos do controle os leem.
 
-    Public Shared ReadOnly StretchImageProperty As DependencyProperty = DependencyProperty.Register("StretchImage", GetType(String), GetType(JaltaRioImage))
+    Public Shared ReadOnly StretchImageProperty As DependencyProperty = DependencyProperty.Register("StretchImage", GetType(String), GetType(JaltaRioImage), New PropertyMetadata(Nothing, Sub(d, e) If e.NewValue IsNot Nothing Then CType(d, Image).Stretch = CType([Enum].Parse(GetType(Stretch), CStr(e.NewValue)), Stretch)))
     Public Property StretchImage As String
         Get
             Return CType(GetValue(StretchImageProperty), String)

@@ -95,12 +95,12 @@ Public Class JaltaRioLabel
         End Set
     End Property
 
-    Public Shared ReadOnly NegritoProperty As DependencyProperty = DependencyProperty.Register("Negrito", GetType(Boolean), GetType(JaltaRioLabel))
-    Public Property Negrito As Boolean
+    Public Shared ReadOnly NegritoProperty As DependencyProperty = DependencyProperty.Register("Negrito", GetType(Object), GetType(JaltaRioLabel), New PropertyMetadata(Nothing, Sub(d, e) CType(d, Label).FontWeight = If(Regras_Validacao.Eh_Verdadeiro(e.NewValue), FontWeights.Bold, FontWeights.Normal)))
+    Public Property Negrito As Object
         Get
-            Return CType(GetValue(NegritoProperty), Boolean)
+            Return CType(GetValue(NegritoProperty), Object)
         End Get
-        Set(value As Boolean)
+        Set(value As Object)
             SetValue(NegritoProperty, value)
         End Set
     End Property

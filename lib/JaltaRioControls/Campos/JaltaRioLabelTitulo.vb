@@ -4,7 +4,7 @@ Public Class JaltaRioLabelTitulo
     #Region "Propriedades das telas"
     ' Valores que as telas definem no XAML; os estilos e modelos do controle os leem.
 
-    Public Shared ReadOnly TextoProperty As DependencyProperty = DependencyProperty.Register("Texto", GetType(String), GetType(JaltaRioLabelTitulo))
+    Public Shared ReadOnly TextoProperty As DependencyProperty = DependencyProperty.Register("Texto", GetType(String), GetType(JaltaRioLabelTitulo), New PropertyMetadata(Nothing, Sub(d, e) CType(d, Label).Content = e.NewValue))
     Public Property Texto As String
         Get
             Return CType(GetValue(TextoProperty), String)
@@ -14,12 +14,12 @@ Public Class JaltaRioLabelTitulo
         End Set
     End Property
 
-    Public Shared ReadOnly Fonte_TamanhoProperty As DependencyProperty = DependencyProperty.Register("Fonte_Tamanho", GetType(Double), GetType(JaltaRioLabelTitulo))
-    Public Property Fonte_Tamanho As Double
+    Public Shared ReadOnly Fonte_TamanhoProperty As DependencyProperty = DependencyProperty.Register("Fonte_Tamanho", GetType(Object), GetType(JaltaRioLabelTitulo), New PropertyMetadata(Nothing, Sub(d, e) If IsNumeric(e.NewValue) Then CType(d, Label).FontSize = CDbl(e.NewValue)))
+    Public Property Fonte_Tamanho As Object
         Get
-            Return CType(GetValue(Fonte_TamanhoProperty), Double)
+            Return CType(GetValue(Fonte_TamanhoProperty), Object)
         End Get
-        Set(value As Double)
+        Set(value As Object)
             SetValue(Fonte_TamanhoProperty, value)
         End Set
     End Property

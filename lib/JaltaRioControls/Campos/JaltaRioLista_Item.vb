@@ -34,7 +34,7 @@ Public Class JaltaRioLista_Item
         End Set
     End Property
 
-    Public Shared ReadOnly TextoProperty As DependencyProperty = DependencyProperty.Register("Texto", GetType(String), GetType(JaltaRioLista_Item))
+    Public Shared ReadOnly TextoProperty As DependencyProperty = DependencyProperty.Register("Texto", GetType(String), GetType(JaltaRioLista_Item), New PropertyMetadata(Nothing, Sub(d, e) CType(d, ContentControl).Content = e.NewValue))
     Public Property Texto As String
         Get
             Return CType(GetValue(TextoProperty), String)

@@ -64,12 +64,12 @@ Public Class JaltaRioMenuItem
         End Set
     End Property
 
-    Public Shared ReadOnly ChecavelProperty As DependencyProperty = DependencyProperty.Register("Checavel", GetType(Boolean), GetType(JaltaRioMenuItem))
-    Public Property Checavel As Boolean
+    Public Shared ReadOnly ChecavelProperty As DependencyProperty = DependencyProperty.Register("Checavel", GetType(Object), GetType(JaltaRioMenuItem), New PropertyMetadata(Nothing, Sub(d, e) CType(d, MenuItem).IsCheckable = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
+    Public Property Checavel As Object
         Get
-            Return CType(GetValue(ChecavelProperty), Boolean)
+            Return CType(GetValue(ChecavelProperty), Object)
         End Get
-        Set(value As Boolean)
+        Set(value As Object)
             SetValue(ChecavelProperty, value)
         End Set
     End Property
@@ -114,7 +114,7 @@ Public Class JaltaRioMenuItem
         End Set
     End Property
 
-    Public Shared ReadOnly TextProperty As DependencyProperty = DependencyProperty.Register("Text", GetType(String), GetType(JaltaRioMenuItem))
+    Public Shared ReadOnly TextProperty As DependencyProperty = DependencyProperty.Register("Text", GetType(String), GetType(JaltaRioMenuItem), New PropertyMetadata(Nothing, Sub(d, e) If CType(d, MenuItem).Header Is Nothing Then CType(d, MenuItem).Header = e.NewValue))
     Public Property Text As String
         Get
             Return CType(GetValue(TextProperty), String)

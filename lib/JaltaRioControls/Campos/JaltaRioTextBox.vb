@@ -439,12 +439,12 @@ Public Class JaltaRioTextBox
     #Region "Propriedades das telas"
     ' Valores que as telas definem no XAML; os estilos e modelos do controle os leem.
 
-    Public Shared ReadOnly EnabledProperty As DependencyProperty = DependencyProperty.Register("Enabled", GetType(Boolean), GetType(JaltaRioTextBox))
-    Public Property Enabled As Boolean
+    Public Shared ReadOnly EnabledProperty As DependencyProperty = DependencyProperty.Register("Enabled", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, TextBox).IsEnabled = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
+    Public Property Enabled As Object
         Get
-            Return CType(GetValue(EnabledProperty), Boolean)
+            Return CType(GetValue(EnabledProperty), Object)
         End Get
-        Set(value As Boolean)
+        Set(value As Object)
             SetValue(EnabledProperty, value)
         End Set
     End Property
@@ -479,17 +479,17 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly TextBox_MaxLengthProperty As DependencyProperty = DependencyProperty.Register("TextBox_MaxLength", GetType(Integer), GetType(JaltaRioTextBox))
-    Public Property TextBox_MaxLength As Integer
+    Public Shared ReadOnly TextBox_MaxLengthProperty As DependencyProperty = DependencyProperty.Register("TextBox_MaxLength", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) If IsNumeric(e.NewValue) Then CType(d, TextBox).MaxLength = CInt(e.NewValue)))
+    Public Property TextBox_MaxLength As Object
         Get
-            Return CType(GetValue(TextBox_MaxLengthProperty), Integer)
+            Return CType(GetValue(TextBox_MaxLengthProperty), Object)
         End Get
-        Set(value As Integer)
+        Set(value As Object)
             SetValue(TextBox_MaxLengthProperty, value)
         End Set
     End Property
 
-    Public Shared ReadOnly Auto_UpperProperty As DependencyProperty = DependencyProperty.Register("Auto_Upper", GetType(String), GetType(JaltaRioTextBox))
+    Public Shared ReadOnly Auto_UpperProperty As DependencyProperty = DependencyProperty.Register("Auto_Upper", GetType(String), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, TextBox).CharacterCasing = If(Regras_Validacao.Eh_Verdadeiro(e.NewValue), CharacterCasing.Upper, CharacterCasing.Normal)))
     Public Property Auto_Upper As String
         Get
             Return CType(GetValue(Auto_UpperProperty), String)
@@ -739,12 +739,12 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly Tamanho_MaximoProperty As DependencyProperty = DependencyProperty.Register("Tamanho_Maximo", GetType(Double), GetType(JaltaRioTextBox))
-    Public Property Tamanho_Maximo As Double
+    Public Shared ReadOnly Tamanho_MaximoProperty As DependencyProperty = DependencyProperty.Register("Tamanho_Maximo", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) If IsNumeric(e.NewValue) Then CType(d, TextBox).MaxLength = CInt(e.NewValue)))
+    Public Property Tamanho_Maximo As Object
         Get
-            Return CType(GetValue(Tamanho_MaximoProperty), Double)
+            Return CType(GetValue(Tamanho_MaximoProperty), Object)
         End Get
-        Set(value As Double)
+        Set(value As Object)
             SetValue(Tamanho_MaximoProperty, value)
         End Set
     End Property
@@ -879,7 +879,7 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly TemLupaProperty As DependencyProperty = DependencyProperty.Register("TemLupa", GetType(String), GetType(JaltaRioTextBox))
+    Public Shared ReadOnly TemLupaProperty As DependencyProperty = DependencyProperty.Register("TemLupa", GetType(String), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioTextBox).Mostrar_Lupa = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
     Public Property TemLupa As String
         Get
             Return CType(GetValue(TemLupaProperty), String)
@@ -909,7 +909,7 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly ObrigatorioProperty As DependencyProperty = DependencyProperty.Register("Obrigatorio", GetType(String), GetType(JaltaRioTextBox))
+    Public Shared ReadOnly ObrigatorioProperty As DependencyProperty = DependencyProperty.Register("Obrigatorio", GetType(String), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioTextBox).Campo_Obrigatorio = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
     Public Property Obrigatorio As String
         Get
             Return CType(GetValue(ObrigatorioProperty), String)
@@ -989,12 +989,12 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly Max_LengthProperty As DependencyProperty = DependencyProperty.Register("Max_Length", GetType(Integer), GetType(JaltaRioTextBox))
-    Public Property Max_Length As Integer
+    Public Shared ReadOnly Max_LengthProperty As DependencyProperty = DependencyProperty.Register("Max_Length", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) If IsNumeric(e.NewValue) Then CType(d, TextBox).MaxLength = CInt(e.NewValue)))
+    Public Property Max_Length As Object
         Get
-            Return CType(GetValue(Max_LengthProperty), Integer)
+            Return CType(GetValue(Max_LengthProperty), Object)
         End Get
-        Set(value As Integer)
+        Set(value As Object)
             SetValue(Max_LengthProperty, value)
         End Set
     End Property
@@ -1089,7 +1089,7 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly Lupa_VisivelProperty As DependencyProperty = DependencyProperty.Register("Lupa_Visivel", GetType(String), GetType(JaltaRioTextBox))
+    Public Shared ReadOnly Lupa_VisivelProperty As DependencyProperty = DependencyProperty.Register("Lupa_Visivel", GetType(String), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioTextBox).Mostrar_Lupa = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
     Public Property Lupa_Visivel As String
         Get
             Return CType(GetValue(Lupa_VisivelProperty), String)
@@ -1329,7 +1329,7 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly LupaProperty As DependencyProperty = DependencyProperty.Register("Lupa", GetType(String), GetType(JaltaRioTextBox))
+    Public Shared ReadOnly LupaProperty As DependencyProperty = DependencyProperty.Register("Lupa", GetType(String), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioTextBox).Mostrar_Lupa = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
     Public Property Lupa As String
         Get
             Return CType(GetValue(LupaProperty), String)
@@ -1349,12 +1349,12 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly HabilitadoProperty As DependencyProperty = DependencyProperty.Register("Habilitado", GetType(Boolean), GetType(JaltaRioTextBox))
-    Public Property Habilitado As Boolean
+    Public Shared ReadOnly HabilitadoProperty As DependencyProperty = DependencyProperty.Register("Habilitado", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, TextBox).IsEnabled = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
+    Public Property Habilitado As Object
         Get
-            Return CType(GetValue(HabilitadoProperty), Boolean)
+            Return CType(GetValue(HabilitadoProperty), Object)
         End Get
-        Set(value As Boolean)
+        Set(value As Object)
             SetValue(HabilitadoProperty, value)
         End Set
     End Property
@@ -1419,12 +1419,12 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly Exibir_LupaProperty As DependencyProperty = DependencyProperty.Register("Exibir_Lupa", GetType(Boolean), GetType(JaltaRioTextBox))
-    Public Property Exibir_Lupa As Boolean
+    Public Shared ReadOnly Exibir_LupaProperty As DependencyProperty = DependencyProperty.Register("Exibir_Lupa", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioTextBox).Mostrar_Lupa = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
+    Public Property Exibir_Lupa As Object
         Get
-            Return CType(GetValue(Exibir_LupaProperty), Boolean)
+            Return CType(GetValue(Exibir_LupaProperty), Object)
         End Get
-        Set(value As Boolean)
+        Set(value As Object)
             SetValue(Exibir_LupaProperty, value)
         End Set
     End Property
@@ -1439,7 +1439,7 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly LabelProperty As DependencyProperty = DependencyProperty.Register("Label", GetType(String), GetType(JaltaRioTextBox))
+    Public Shared ReadOnly LabelProperty As DependencyProperty = DependencyProperty.Register("Label", GetType(String), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioTextBox).Titulo = Convert.ToString(e.NewValue)))
     Public Property Label As String
         Get
             Return CType(GetValue(LabelProperty), String)
@@ -1459,12 +1459,12 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly Habilita_BuscaProperty As DependencyProperty = DependencyProperty.Register("Habilita_Busca", GetType(Boolean), GetType(JaltaRioTextBox))
-    Public Property Habilita_Busca As Boolean
+    Public Shared ReadOnly Habilita_BuscaProperty As DependencyProperty = DependencyProperty.Register("Habilita_Busca", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioTextBox).Mostrar_Lupa = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
+    Public Property Habilita_Busca As Object
         Get
-            Return CType(GetValue(Habilita_BuscaProperty), Boolean)
+            Return CType(GetValue(Habilita_BuscaProperty), Object)
         End Get
-        Set(value As Boolean)
+        Set(value As Object)
             SetValue(Habilita_BuscaProperty, value)
         End Set
     End Property
@@ -1559,12 +1559,12 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly EditavelProperty As DependencyProperty = DependencyProperty.Register("Editavel", GetType(Boolean), GetType(JaltaRioTextBox))
-    Public Property Editavel As Boolean
+    Public Shared ReadOnly EditavelProperty As DependencyProperty = DependencyProperty.Register("Editavel", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, TextBox).IsReadOnly = Not Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
+    Public Property Editavel As Object
         Get
-            Return CType(GetValue(EditavelProperty), Boolean)
+            Return CType(GetValue(EditavelProperty), Object)
         End Get
-        Set(value As Boolean)
+        Set(value As Object)
             SetValue(EditavelProperty, value)
         End Set
     End Property
@@ -1599,7 +1599,7 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly Somente_LeituraProperty As DependencyProperty = DependencyProperty.Register("Somente_Leitura", GetType(String), GetType(JaltaRioTextBox))
+    Public Shared ReadOnly Somente_LeituraProperty As DependencyProperty = DependencyProperty.Register("Somente_Leitura", GetType(String), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, TextBox).IsReadOnly = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
     Public Property Somente_Leitura As String
         Get
             Return CType(GetValue(Somente_LeituraProperty), String)
@@ -1649,12 +1649,12 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly Apenas_LeituraProperty As DependencyProperty = DependencyProperty.Register("Apenas_Leitura", GetType(Boolean), GetType(JaltaRioTextBox))
-    Public Property Apenas_Leitura As Boolean
+    Public Shared ReadOnly Apenas_LeituraProperty As DependencyProperty = DependencyProperty.Register("Apenas_Leitura", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, TextBox).IsReadOnly = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
+    Public Property Apenas_Leitura As Object
         Get
-            Return CType(GetValue(Apenas_LeituraProperty), Boolean)
+            Return CType(GetValue(Apenas_LeituraProperty), Object)
         End Get
-        Set(value As Boolean)
+        Set(value As Object)
             SetValue(Apenas_LeituraProperty, value)
         End Set
     End Property
@@ -1819,12 +1819,12 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly CaixaAltaProperty As DependencyProperty = DependencyProperty.Register("CaixaAlta", GetType(Boolean), GetType(JaltaRioTextBox))
-    Public Property CaixaAlta As Boolean
+    Public Shared ReadOnly CaixaAltaProperty As DependencyProperty = DependencyProperty.Register("CaixaAlta", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, TextBox).CharacterCasing = If(Regras_Validacao.Eh_Verdadeiro(e.NewValue), CharacterCasing.Upper, CharacterCasing.Normal)))
+    Public Property CaixaAlta As Object
         Get
-            Return CType(GetValue(CaixaAltaProperty), Boolean)
+            Return CType(GetValue(CaixaAltaProperty), Object)
         End Get
-        Set(value As Boolean)
+        Set(value As Object)
             SetValue(CaixaAltaProperty, value)
         End Set
     End Property
@@ -1989,7 +1989,7 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly CaptionProperty As DependencyProperty = DependencyProperty.Register("Caption", GetType(String), GetType(JaltaRioTextBox))
+    Public Shared ReadOnly CaptionProperty As DependencyProperty = DependencyProperty.Register("Caption", GetType(String), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioTextBox).Titulo = Convert.ToString(e.NewValue)))
     Public Property Caption As String
         Get
             Return CType(GetValue(CaptionProperty), String)
@@ -2249,12 +2249,12 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly ReadOnlyProperty As DependencyProperty = DependencyProperty.Register("ReadOnly", GetType(Boolean), GetType(JaltaRioTextBox))
-    Public Property [ReadOnly] As Boolean
+    Public Shared ReadOnly ReadOnlyProperty As DependencyProperty = DependencyProperty.Register("ReadOnly", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, TextBox).IsReadOnly = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
+    Public Property [ReadOnly] As Object
         Get
-            Return CType(GetValue(ReadOnlyProperty), Boolean)
+            Return CType(GetValue(ReadOnlyProperty), Object)
         End Get
-        Set(value As Boolean)
+        Set(value As Object)
             SetValue(ReadOnlyProperty, value)
         End Set
     End Property
@@ -2619,12 +2619,12 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly Forcar_Caixa_AltaProperty As DependencyProperty = DependencyProperty.Register("Forcar_Caixa_Alta", GetType(Boolean), GetType(JaltaRioTextBox))
-    Public Property Forcar_Caixa_Alta As Boolean
+    Public Shared ReadOnly Forcar_Caixa_AltaProperty As DependencyProperty = DependencyProperty.Register("Forcar_Caixa_Alta", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, TextBox).CharacterCasing = If(Regras_Validacao.Eh_Verdadeiro(e.NewValue), CharacterCasing.Upper, CharacterCasing.Normal)))
+    Public Property Forcar_Caixa_Alta As Object
         Get
-            Return CType(GetValue(Forcar_Caixa_AltaProperty), Boolean)
+            Return CType(GetValue(Forcar_Caixa_AltaProperty), Object)
         End Get
-        Set(value As Boolean)
+        Set(value As Object)
             SetValue(Forcar_Caixa_AltaProperty, value)
         End Set
     End Property
@@ -2689,12 +2689,12 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly Maximo_CaracteresProperty As DependencyProperty = DependencyProperty.Register("Maximo_Caracteres", GetType(Integer), GetType(JaltaRioTextBox))
-    Public Property Maximo_Caracteres As Integer
+    Public Shared ReadOnly Maximo_CaracteresProperty As DependencyProperty = DependencyProperty.Register("Maximo_Caracteres", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) If IsNumeric(e.NewValue) Then CType(d, TextBox).MaxLength = CInt(e.NewValue)))
+    Public Property Maximo_Caracteres As Object
         Get
-            Return CType(GetValue(Maximo_CaracteresProperty), Integer)
+            Return CType(GetValue(Maximo_CaracteresProperty), Object)
         End Get
-        Set(value As Integer)
+        Set(value As Object)
             SetValue(Maximo_CaracteresProperty, value)
         End Set
     End Property
@@ -2709,12 +2709,12 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly JaltaRio_MaxLengthProperty As DependencyProperty = DependencyProperty.Register("JaltaRio_MaxLength", GetType(Integer), GetType(JaltaRioTextBox))
-    Public Property JaltaRio_MaxLength As Integer
+    Public Shared ReadOnly JaltaRio_MaxLengthProperty As DependencyProperty = DependencyProperty.Register("JaltaRio_MaxLength", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) If IsNumeric(e.NewValue) Then CType(d, TextBox).MaxLength = CInt(e.NewValue)))
+    Public Property JaltaRio_MaxLength As Object
         Get
-            Return CType(GetValue(JaltaRio_MaxLengthProperty), Integer)
+            Return CType(GetValue(JaltaRio_MaxLengthProperty), Object)
         End Get
-        Set(value As Integer)
+        Set(value As Object)
             SetValue(JaltaRio_MaxLengthProperty, value)
         End Set
     End Property
@@ -3019,12 +3019,12 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly ValorMaximoProperty As DependencyProperty = DependencyProperty.Register("ValorMaximo", GetType(Integer), GetType(JaltaRioTextBox))
-    Public Property ValorMaximo As Integer
+    Public Shared ReadOnly ValorMaximoProperty As DependencyProperty = DependencyProperty.Register("ValorMaximo", GetType(Double), GetType(JaltaRioTextBox))
+    Public Property ValorMaximo As Double
         Get
-            Return CType(GetValue(ValorMaximoProperty), Integer)
+            Return CType(GetValue(ValorMaximoProperty), Double)
         End Get
-        Set(value As Integer)
+        Set(value As Double)
             SetValue(ValorMaximoProperty, value)
         End Set
     End Property
@@ -3269,7 +3269,7 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly jaltario_lupa_visivelProperty As DependencyProperty = DependencyProperty.Register("jaltario_lupa_visivel", GetType(String), GetType(JaltaRioTextBox))
+    Public Shared ReadOnly jaltario_lupa_visivelProperty As DependencyProperty = DependencyProperty.Register("jaltario_lupa_visivel", GetType(String), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioTextBox).Mostrar_Lupa = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
     Public Property jaltario_lupa_visivel As String
         Get
             Return CType(GetValue(jaltario_lupa_visivelProperty), String)
@@ -3349,12 +3349,12 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly Mostra_LupaProperty As DependencyProperty = DependencyProperty.Register("Mostra_Lupa", GetType(Boolean), GetType(JaltaRioTextBox))
-    Public Property Mostra_Lupa As Boolean
+    Public Shared ReadOnly Mostra_LupaProperty As DependencyProperty = DependencyProperty.Register("Mostra_Lupa", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioTextBox).Mostrar_Lupa = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
+    Public Property Mostra_Lupa As Object
         Get
-            Return CType(GetValue(Mostra_LupaProperty), Boolean)
+            Return CType(GetValue(Mostra_LupaProperty), Object)
         End Get
-        Set(value As Boolean)
+        Set(value As Object)
             SetValue(Mostra_LupaProperty, value)
         End Set
     End Property
@@ -3609,12 +3609,12 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly LetraMaiusculaProperty As DependencyProperty = DependencyProperty.Register("LetraMaiuscula", GetType(Boolean), GetType(JaltaRioTextBox))
-    Public Property LetraMaiuscula As Boolean
+    Public Shared ReadOnly LetraMaiusculaProperty As DependencyProperty = DependencyProperty.Register("LetraMaiuscula", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, TextBox).CharacterCasing = If(Regras_Validacao.Eh_Verdadeiro(e.NewValue), CharacterCasing.Upper, CharacterCasing.Normal)))
+    Public Property LetraMaiuscula As Object
         Get
-            Return CType(GetValue(LetraMaiusculaProperty), Boolean)
+            Return CType(GetValue(LetraMaiusculaProperty), Object)
         End Get
-        Set(value As Boolean)
+        Set(value As Object)
             SetValue(LetraMaiusculaProperty, value)
         End Set
     End Property
@@ -3679,12 +3679,12 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly IsRequiredProperty As DependencyProperty = DependencyProperty.Register("IsRequired", GetType(Boolean), GetType(JaltaRioTextBox))
-    Public Property IsRequired As Boolean
+    Public Shared ReadOnly IsRequiredProperty As DependencyProperty = DependencyProperty.Register("IsRequired", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioTextBox).Campo_Obrigatorio = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
+    Public Property IsRequired As Object
         Get
-            Return CType(GetValue(IsRequiredProperty), Boolean)
+            Return CType(GetValue(IsRequiredProperty), Object)
         End Get
-        Set(value As Boolean)
+        Set(value As Object)
             SetValue(IsRequiredProperty, value)
         End Set
     End Property
@@ -4049,17 +4049,17 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly Mostra_Botao_LupaProperty As DependencyProperty = DependencyProperty.Register("Mostra_Botao_Lupa", GetType(Boolean), GetType(JaltaRioTextBox))
-    Public Property Mostra_Botao_Lupa As Boolean
+    Public Shared ReadOnly Mostra_Botao_LupaProperty As DependencyProperty = DependencyProperty.Register("Mostra_Botao_Lupa", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioTextBox).Mostrar_Lupa = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
+    Public Property Mostra_Botao_Lupa As Object
         Get
-            Return CType(GetValue(Mostra_Botao_LupaProperty), Boolean)
+            Return CType(GetValue(Mostra_Botao_LupaProperty), Object)
         End Get
-        Set(value As Boolean)
+        Set(value As Object)
             SetValue(Mostra_Botao_LupaProperty, value)
         End Set
     End Property
 
-    Public Shared ReadOnly Texto_TituloProperty As DependencyProperty = DependencyProperty.Register("Texto_Titulo", GetType(String), GetType(JaltaRioTextBox))
+    Public Shared ReadOnly Texto_TituloProperty As DependencyProperty = DependencyProperty.Register("Texto_Titulo", GetType(String), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioTextBox).Titulo = Convert.ToString(e.NewValue)))
     Public Property Texto_Titulo As String
         Get
             Return CType(GetValue(Texto_TituloProperty), String)
@@ -4479,12 +4479,12 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly EhSomenteLeituraProperty As DependencyProperty = DependencyProperty.Register("EhSomenteLeitura", GetType(Boolean), GetType(JaltaRioTextBox))
-    Public Property EhSomenteLeitura As Boolean
+    Public Shared ReadOnly EhSomenteLeituraProperty As DependencyProperty = DependencyProperty.Register("EhSomenteLeitura", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, TextBox).IsReadOnly = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
+    Public Property EhSomenteLeitura As Object
         Get
-            Return CType(GetValue(EhSomenteLeituraProperty), Boolean)
+            Return CType(GetValue(EhSomenteLeituraProperty), Object)
         End Get
-        Set(value As Boolean)
+        Set(value As Object)
             SetValue(EhSomenteLeituraProperty, value)
         End Set
     End Property
@@ -5089,7 +5089,7 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly Text_TituloProperty As DependencyProperty = DependencyProperty.Register("Text_Titulo", GetType(String), GetType(JaltaRioTextBox))
+    Public Shared ReadOnly Text_TituloProperty As DependencyProperty = DependencyProperty.Register("Text_Titulo", GetType(String), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioTextBox).Titulo = Convert.ToString(e.NewValue)))
     Public Property Text_Titulo As String
         Get
             Return CType(GetValue(Text_TituloProperty), String)
@@ -5119,7 +5119,7 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly Titulo_TextoProperty As DependencyProperty = DependencyProperty.Register("Titulo_Texto", GetType(String), GetType(JaltaRioTextBox))
+    Public Shared ReadOnly Titulo_TextoProperty As DependencyProperty = DependencyProperty.Register("Titulo_Texto", GetType(String), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioTextBox).Titulo = Convert.ToString(e.NewValue)))
     Public Property Titulo_Texto As String
         Get
             Return CType(GetValue(Titulo_TextoProperty), String)
@@ -5319,12 +5319,12 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly Is_Read_OnlyProperty As DependencyProperty = DependencyProperty.Register("Is_Read_Only", GetType(Boolean), GetType(JaltaRioTextBox))
-    Public Property Is_Read_Only As Boolean
+    Public Shared ReadOnly Is_Read_OnlyProperty As DependencyProperty = DependencyProperty.Register("Is_Read_Only", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, TextBox).IsReadOnly = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
+    Public Property Is_Read_Only As Object
         Get
-            Return CType(GetValue(Is_Read_OnlyProperty), Boolean)
+            Return CType(GetValue(Is_Read_OnlyProperty), Object)
         End Get
-        Set(value As Boolean)
+        Set(value As Object)
             SetValue(Is_Read_OnlyProperty, value)
         End Set
     End Property
@@ -5339,12 +5339,12 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly Lupa_VisibleProperty As DependencyProperty = DependencyProperty.Register("Lupa_Visible", GetType(Boolean), GetType(JaltaRioTextBox))
-    Public Property Lupa_Visible As Boolean
+    Public Shared ReadOnly Lupa_VisibleProperty As DependencyProperty = DependencyProperty.Register("Lupa_Visible", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioTextBox).Mostrar_Lupa = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
+    Public Property Lupa_Visible As Object
         Get
-            Return CType(GetValue(Lupa_VisibleProperty), Boolean)
+            Return CType(GetValue(Lupa_VisibleProperty), Object)
         End Get
-        Set(value As Boolean)
+        Set(value As Object)
             SetValue(Lupa_VisibleProperty, value)
         End Set
     End Property
@@ -5519,12 +5519,12 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly Preenchimento_ObrigatorioProperty As DependencyProperty = DependencyProperty.Register("Preenchimento_Obrigatorio", GetType(Boolean), GetType(JaltaRioTextBox))
-    Public Property Preenchimento_Obrigatorio As Boolean
+    Public Shared ReadOnly Preenchimento_ObrigatorioProperty As DependencyProperty = DependencyProperty.Register("Preenchimento_Obrigatorio", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioTextBox).Campo_Obrigatorio = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
+    Public Property Preenchimento_Obrigatorio As Object
         Get
-            Return CType(GetValue(Preenchimento_ObrigatorioProperty), Boolean)
+            Return CType(GetValue(Preenchimento_ObrigatorioProperty), Object)
         End Get
-        Set(value As Boolean)
+        Set(value As Object)
             SetValue(Preenchimento_ObrigatorioProperty, value)
         End Set
     End Property

@@ -213,12 +213,12 @@ Public Class JaltaRioTextBoxNumerico
         End Set
     End Property
 
-    Public Shared ReadOnly PrecisaoProperty As DependencyProperty = DependencyProperty.Register("Precisao", GetType(Integer), GetType(JaltaRioTextBoxNumerico))
-    Public Property Precisao As Integer
+    Public Shared ReadOnly PrecisaoProperty As DependencyProperty = DependencyProperty.Register("Precisao", GetType(Object), GetType(JaltaRioTextBoxNumerico), New PropertyMetadata(Nothing, Sub(d, e) If IsNumeric(e.NewValue) Then CType(d, JaltaRioTextBoxNumerico).Casas_Decimais = CInt(e.NewValue)))
+    Public Property Precisao As Object
         Get
-            Return CType(GetValue(PrecisaoProperty), Integer)
+            Return CType(GetValue(PrecisaoProperty), Object)
         End Get
-        Set(value As Integer)
+        Set(value As Object)
             SetValue(PrecisaoProperty, value)
         End Set
     End Property
@@ -283,7 +283,7 @@ Public Class JaltaRioTextBoxNumerico
         End Set
     End Property
 
-    Public Shared ReadOnly MaximoProperty As DependencyProperty = DependencyProperty.Register("Maximo", GetType(String), GetType(JaltaRioTextBoxNumerico))
+    Public Shared ReadOnly MaximoProperty As DependencyProperty = DependencyProperty.Register("Maximo", GetType(String), GetType(JaltaRioTextBoxNumerico), New PropertyMetadata(Nothing, Sub(d, e) If e.NewValue IsNot Nothing Then CType(d, JaltaRioTextBoxNumerico).Valor_Maximo = Regras_Numericas.Converter(Convert.ToString(e.NewValue))))
     Public Property Maximo As String
         Get
             Return CType(GetValue(MaximoProperty), String)
@@ -313,12 +313,12 @@ Public Class JaltaRioTextBoxNumerico
         End Set
     End Property
 
-    Public Shared ReadOnly Numero_Casas_DecimaisProperty As DependencyProperty = DependencyProperty.Register("Numero_Casas_Decimais", GetType(Integer), GetType(JaltaRioTextBoxNumerico))
-    Public Property Numero_Casas_Decimais As Integer
+    Public Shared ReadOnly Numero_Casas_DecimaisProperty As DependencyProperty = DependencyProperty.Register("Numero_Casas_Decimais", GetType(Object), GetType(JaltaRioTextBoxNumerico), New PropertyMetadata(Nothing, Sub(d, e) If IsNumeric(e.NewValue) Then CType(d, JaltaRioTextBoxNumerico).Casas_Decimais = CInt(e.NewValue)))
+    Public Property Numero_Casas_Decimais As Object
         Get
-            Return CType(GetValue(Numero_Casas_DecimaisProperty), Integer)
+            Return CType(GetValue(Numero_Casas_DecimaisProperty), Object)
         End Get
-        Set(value As Integer)
+        Set(value As Object)
             SetValue(Numero_Casas_DecimaisProperty, value)
         End Set
     End Property
@@ -353,12 +353,12 @@ Public Class JaltaRioTextBoxNumerico
         End Set
     End Property
 
-    Public Shared ReadOnly Numeric_MaxValueProperty As DependencyProperty = DependencyProperty.Register("Numeric_MaxValue", GetType(Integer), GetType(JaltaRioTextBoxNumerico))
-    Public Property Numeric_MaxValue As Integer
+    Public Shared ReadOnly Numeric_MaxValueProperty As DependencyProperty = DependencyProperty.Register("Numeric_MaxValue", GetType(Double), GetType(JaltaRioTextBoxNumerico))
+    Public Property Numeric_MaxValue As Double
         Get
-            Return CType(GetValue(Numeric_MaxValueProperty), Integer)
+            Return CType(GetValue(Numeric_MaxValueProperty), Double)
         End Get
-        Set(value As Integer)
+        Set(value As Double)
             SetValue(Numeric_MaxValueProperty, value)
         End Set
     End Property
@@ -423,12 +423,12 @@ Public Class JaltaRioTextBoxNumerico
         End Set
     End Property
 
-    Public Shared ReadOnly MaxValueProperty As DependencyProperty = DependencyProperty.Register("MaxValue", GetType(Integer), GetType(JaltaRioTextBoxNumerico))
-    Public Property MaxValue As Integer
+    Public Shared ReadOnly MaxValueProperty As DependencyProperty = DependencyProperty.Register("MaxValue", GetType(Object), GetType(JaltaRioTextBoxNumerico), New PropertyMetadata(Nothing, Sub(d, e) If e.NewValue IsNot Nothing Then CType(d, JaltaRioTextBoxNumerico).Valor_Maximo = Regras_Numericas.Converter(Convert.ToString(e.NewValue))))
+    Public Property MaxValue As Object
         Get
-            Return CType(GetValue(MaxValueProperty), Integer)
+            Return CType(GetValue(MaxValueProperty), Object)
         End Get
-        Set(value As Integer)
+        Set(value As Object)
             SetValue(MaxValueProperty, value)
         End Set
     End Property
@@ -453,17 +453,17 @@ Public Class JaltaRioTextBoxNumerico
         End Set
     End Property
 
-    Public Shared ReadOnly Total_DecimaisProperty As DependencyProperty = DependencyProperty.Register("Total_Decimais", GetType(Integer), GetType(JaltaRioTextBoxNumerico))
-    Public Property Total_Decimais As Integer
+    Public Shared ReadOnly Total_DecimaisProperty As DependencyProperty = DependencyProperty.Register("Total_Decimais", GetType(Object), GetType(JaltaRioTextBoxNumerico), New PropertyMetadata(Nothing, Sub(d, e) If IsNumeric(e.NewValue) Then CType(d, JaltaRioTextBoxNumerico).Casas_Decimais = CInt(e.NewValue)))
+    Public Property Total_Decimais As Object
         Get
-            Return CType(GetValue(Total_DecimaisProperty), Integer)
+            Return CType(GetValue(Total_DecimaisProperty), Object)
         End Get
-        Set(value As Integer)
+        Set(value As Object)
             SetValue(Total_DecimaisProperty, value)
         End Set
     End Property
 
-    Public Shared ReadOnly MinimoProperty As DependencyProperty = DependencyProperty.Register("Minimo", GetType(String), GetType(JaltaRioTextBoxNumerico))
+    Public Shared ReadOnly MinimoProperty As DependencyProperty = DependencyProperty.Register("Minimo", GetType(String), GetType(JaltaRioTextBoxNumerico), New PropertyMetadata(Nothing, Sub(d, e) If e.NewValue IsNot Nothing Then CType(d, JaltaRioTextBoxNumerico).Valor_Minimo = Regras_Numericas.Converter(Convert.ToString(e.NewValue))))
     Public Property Minimo As String
         Get
             Return CType(GetValue(MinimoProperty), String)
@@ -493,12 +493,12 @@ Public Class JaltaRioTextBoxNumerico
         End Set
     End Property
 
-    Public Shared ReadOnly ValorMinimoProperty As DependencyProperty = DependencyProperty.Register("ValorMinimo", GetType(Integer), GetType(JaltaRioTextBoxNumerico))
-    Public Property ValorMinimo As Integer
+    Public Shared ReadOnly ValorMinimoProperty As DependencyProperty = DependencyProperty.Register("ValorMinimo", GetType(Object), GetType(JaltaRioTextBoxNumerico), New PropertyMetadata(Nothing, Sub(d, e) If e.NewValue IsNot Nothing Then CType(d, JaltaRioTextBoxNumerico).Valor_Minimo = Regras_Numericas.Converter(Convert.ToString(e.NewValue))))
+    Public Property ValorMinimo As Object
         Get
-            Return CType(GetValue(ValorMinimoProperty), Integer)
+            Return CType(GetValue(ValorMinimoProperty), Object)
         End Get
-        Set(value As Integer)
+        Set(value As Object)
             SetValue(ValorMinimoProperty, value)
         End Set
     End Property
@@ -753,12 +753,12 @@ Public Class JaltaRioTextBoxNumerico
         End Set
     End Property
 
-    Public Shared ReadOnly MaximumProperty As DependencyProperty = DependencyProperty.Register("Maximum", GetType(Integer), GetType(JaltaRioTextBoxNumerico))
-    Public Property Maximum As Integer
+    Public Shared ReadOnly MaximumProperty As DependencyProperty = DependencyProperty.Register("Maximum", GetType(Object), GetType(JaltaRioTextBoxNumerico), New PropertyMetadata(Nothing, Sub(d, e) If e.NewValue IsNot Nothing Then CType(d, JaltaRioTextBoxNumerico).Valor_Maximo = Regras_Numericas.Converter(Convert.ToString(e.NewValue))))
+    Public Property Maximum As Object
         Get
-            Return CType(GetValue(MaximumProperty), Integer)
+            Return CType(GetValue(MaximumProperty), Object)
         End Get
-        Set(value As Integer)
+        Set(value As Object)
             SetValue(MaximumProperty, value)
         End Set
     End Property

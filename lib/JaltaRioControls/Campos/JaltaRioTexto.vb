@@ -4,7 +4,7 @@ Public Class JaltaRioTexto
     #Region "Propriedades das telas"
     ' Valores que as telas definem no XAML; os estilos e modelos do controle os leem.
 
-    Public Shared ReadOnly TextoProperty As DependencyProperty = DependencyProperty.Register("Texto", GetType(String), GetType(JaltaRioTexto))
+    Public Shared ReadOnly TextoProperty As DependencyProperty = DependencyProperty.Register("Texto", GetType(String), GetType(JaltaRioTexto), New PropertyMetadata(Nothing, Sub(d, e) CType(d, TextBlock).Text = Convert.ToString(e.NewValue)))
     Public Property Texto As String
         Get
             Return CType(GetValue(TextoProperty), String)

@@ -14,7 +14,7 @@ Public Class JaltaRioTitle
         End Set
     End Property
 
-    Public Shared ReadOnly TextoProperty As DependencyProperty = DependencyProperty.Register("Texto", GetType(String), GetType(JaltaRioTitle))
+    Public Shared ReadOnly TextoProperty As DependencyProperty = DependencyProperty.Register("Texto", GetType(String), GetType(JaltaRioTitle), New PropertyMetadata(Nothing, Sub(d, e) CType(d, TextBlock).Text = Convert.ToString(e.NewValue)))
     Public Property Texto As String
         Get
             Return CType(GetValue(TextoProperty), String)

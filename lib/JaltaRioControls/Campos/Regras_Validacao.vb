@@ -42,4 +42,17 @@ Public Class Regras_Validacao
         Return Titulo.Trim().TrimEnd(":"c).Trim()
     End Function
 
+    ''' <summary>
+    ''' Lê como sim/não um valor que o XAML das telas escreve de vários jeitos: True, "Sim",
+    ''' "Verdadeiro", "S", "Visible", "Show", 1; o resto (e Nothing) é não.
+    ''' </summary>
+    Public Shared Function Eh_Verdadeiro(Valor As Object) As Boolean
+        If Valor Is Nothing Then Return False
+        If TypeOf Valor Is Boolean Then Return CBool(Valor)
+        Select Case Convert.ToString(Valor, Globalization.CultureInfo.InvariantCulture).Trim().ToLowerInvariant()
+            Case "true", "sim", "s", "verdadeiro", "visible", "show", "1" : Return True
+            Case Else : Return False
+        End Select
+    End Function
+
 End Class
