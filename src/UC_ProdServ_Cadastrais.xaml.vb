@@ -559,10 +559,10 @@ Public Class FractionalStockScreen
 
         'Mostra Esconde Sub Módulos
         _Tela_Pai.Slider_Menu.Retorna_UserControl(Of ProductFractionView).IsEnabled = Mostra
-        _Tela_Pai.Slider_Menu.Retorna_UserControl(Of PriceTab).IsEnabled = Mostra
+        _Tela_Pai.Slider_Menu.Retorna_UserControl(Of PriceRangeEditor).IsEnabled = Mostra
         _Tela_Pai.Slider_Menu.Retorna_UserControl(Of MinIdealStockControl).IsEnabled = Mostra
         _Tela_Pai.Slider_Menu.Retorna_UserControl(Of ProdServAuditScreen).IsEnabled = Mostra
-        _Tela_Pai.Slider_Menu.Retorna_UserControl(Of PurchaseTab).IsEnabled = Mostra
+        _Tela_Pai.Slider_Menu.Retorna_UserControl(Of ProdServFornecedoresScreen).IsEnabled = Mostra
         _Tela_Pai.Slider_Menu.Retorna_UserControl(Of ProdServSimilaresControl).IsEnabled = Mostra
 
 
@@ -571,10 +571,10 @@ Public Class FractionalStockScreen
         If _Item_Selecionado.Codigo = "V" Then
 
             If TypeOf _Tela_Pai.Slider_Menu.SelectedItem.UserControl Is ProductFractionView _
-             OrElse TypeOf _Tela_Pai.Slider_Menu.SelectedItem.UserControl Is PriceTab _
+             OrElse TypeOf _Tela_Pai.Slider_Menu.SelectedItem.UserControl Is PriceRangeEditor _
              OrElse TypeOf _Tela_Pai.Slider_Menu.SelectedItem.UserControl Is MinIdealStockControl _
              OrElse TypeOf _Tela_Pai.Slider_Menu.SelectedItem.UserControl Is ProdServAuditScreen _
-             OrElse TypeOf _Tela_Pai.Slider_Menu.SelectedItem.UserControl Is PurchaseTab _
+             OrElse TypeOf _Tela_Pai.Slider_Menu.SelectedItem.UserControl Is ProdServFornecedoresScreen _
              OrElse TypeOf _Tela_Pai.Slider_Menu.SelectedItem.UserControl Is ProdServSimilaresControl Then
                 _Tela_Pai.Slider_Menu.Seleciona_Primeiro_Disponivel()
             End If

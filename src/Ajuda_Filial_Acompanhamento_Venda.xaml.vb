@@ -1,0 +1,11 @@
+''' <summary>
+''' Help popup shown next to its help button: Filial.
+''' </summary>
+Public Class Ajuda_Filial_Acompanhamento_Venda
+    Sub New()
+
+        InitializeComponent()
+
+    End Sub
+
+End Class

@@ -1,0 +1,11 @@
+''' <summary>
+''' Help popup shown next to its help button: Cabeçalho.
+''' </summary>
+Public Class UC_Ajuda_Cab_1
+    Sub New()
+
+        InitializeComponent()
+
+    End Sub
+
+End Class

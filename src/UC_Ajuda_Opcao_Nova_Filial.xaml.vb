@@ -1,0 +1,11 @@
+''' <summary>
+''' Help popup shown next to its help button: Nova filial.
+''' </summary>
+Public Class UC_Ajuda_Opcao_Nova_Filial
+    Sub New()
+
+        InitializeComponent()
+
+    End Sub
+
+End Class

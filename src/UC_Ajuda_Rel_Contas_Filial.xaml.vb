@@ -1,0 +1,11 @@
+''' <summary>
+''' Help popup shown next to its help button: Filial.
+''' </summary>
+Public Class UC_Ajuda_Rel_Contas_Filial
+    Sub New()
+
+        InitializeComponent()
+
+    End Sub
+
+End Class
