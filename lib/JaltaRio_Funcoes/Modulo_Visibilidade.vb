@@ -36,4 +36,10 @@ Public Module Modulo_Visibilidade
         SetVisibilidade_Atual(DirectCast(Painel, DependencyObject), Visivel, Oculto, Concluido)
     End Sub
 
+    ''' <summary>Shows the panel (Visivel) or collapses it.</summary>
+    <Extension()>
+    Public Sub SetVisibility(Painel As Panel, Visivel As Boolean)
+        SetVisibilidade_Atual(DirectCast(Painel, DependencyObject), Visivel)
+    End Sub
+
 End Module

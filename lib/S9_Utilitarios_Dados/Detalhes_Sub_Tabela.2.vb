@@ -108,8 +108,40 @@ Public Class Detalhes_Sub_Tabela(Of T As Class, TAlvo)
                           Optional Pesquisa_Inicial_Auto As Boolean = True,
                           Optional Mostrar_Botao_Selecionar As Boolean = True,
                           Optional Permite_Arrastar As Boolean = True,
-                          Optional Texto_Aviso As String = "")
+                          Optional Texto_Aviso As String = "",
+                          Optional Valor_Inicial_Busca As String = Nothing,
+                          Optional Texto_Inicial As String = Nothing,
+                          Optional Valor_Busca As String = Nothing,
+                          Optional Selecionado_Inicial As String = Nothing,
+                          Optional Top_Preenchimento_Automatico As Boolean? = Nothing,
+                          Optional Margem_Tela As Thickness? = Nothing,
+                          Optional Margem_Tela_Selecao As Thickness? = Nothing,
+                          Optional Margens_Topo_Base As Thickness? = Nothing,
+                          Optional Margem As Thickness? = Nothing,
+                          Optional Descricao_Expander As String = Nothing,
+                          Optional Componente_Filtrar As UIElement = Nothing,
+                          Optional Tela_Filha As UIElement = Nothing,
+                          Optional Acao_Obter_Foco As UIElement = Nothing,
+                          Optional Retorno_Foco_Cancelamento As UIElement = Nothing,
+                          Optional Retorno_Foco_Cancelado As UIElement = Nothing,
+                          Optional Control_Foco_Cancelamento As UIElement = Nothing,
+                          Optional Botao_Direito As UIElement = Nothing,
+                          Optional Where_Extra As Linq.Expressions.Expression(Of Func(Of T, Boolean)) = Nothing,
+                          Optional Lista_Colunas As String() = Nothing,
+                          Optional Campos_Retorno As String() = Nothing,
+                          Optional Campos_Like As String() = Nothing,
+                          Optional Estilo_Popup As Ambiente.Estilo_Borda_Fundo_Modulos? = Nothing)
         If Somente_Leitura OrElse Tela_Raiz Is Nothing Then Exit Sub
+
+        ' The screens name some arguments in other ways; each takes the place of its argument above.
+        Texto_Busca_Inicial = If(Valor_Inicial_Busca, If(Texto_Inicial, If(Valor_Busca, If(Selecionado_Inicial, Texto_Busca_Inicial))))
+        If Top_Preenchimento_Automatico.HasValue Then Pesquisa_Inicial_Auto = Top_Preenchimento_Automatico.Value
+        margem_form_de_busca = If(Margem_Tela, If(Margem_Tela_Selecao, If(Margens_Topo_Base, If(Margem, margem_form_de_busca))))
+        Texto_Aviso = If(Descricao_Expander, Texto_Aviso)
+        Controle_Retorno = If(Componente_Filtrar, If(Tela_Filha, If(Acao_Obter_Foco, If(Retorno_Foco_Cancelamento, If(Retorno_Foco_Cancelado, If(Control_Foco_Cancelamento, If(Botao_Direito, Controle_Retorno)))))))
+        Filtro = E_Tambem(Filtro, Where_Extra)
+        Colunas_Visiveis = If(Lista_Colunas, If(Campos_Retorno, If(Campos_Like, Colunas_Visiveis)))
+        If Estilo_Popup.HasValue Then Estilo_Borda_Fundo_Modulo = Estilo_Popup.Value
 
         If Campos Is Nothing Then Campos = {Campo_Detalhe, Campo_Chave, Campo_Salvar}.Where(Function(C) Not String.IsNullOrEmpty(C)).Distinct().ToArray()
         If Colunas_Visiveis Is Nothing AndAlso Colunas Is Nothing Then Colunas_Visiveis = {"Nome", "Código"}.Take(Math.Min(2, Campos.Length)).ToArray()

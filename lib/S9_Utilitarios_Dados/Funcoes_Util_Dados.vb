@@ -15,11 +15,11 @@ Partial Public Module Funcoes_Util_Dados
 #Region "Log"
 
     ''' <summary>
-    ''' Writes one entry of the general log (Log_Geral): area, screen, action kind, level and
-    ''' description, the record it concerns (Ordem_Origem_Log, Nome_Origem_Log) and a value, under
-    ''' the branch and the employee (0: the current ones) at the database server's time. The entry
-    ''' is written in the background unless Aguardar; a failure to write it is traced and does not
-    ''' stop the screen.
+    ''' Writes one entry of the general log (Log_Geral): area, screen, action kind and description,
+    ''' under the branch and the employee (0: the current ones) and this computer, at the time it is
+    ''' written. The level, the record it concerns (Ordem_Origem_Log, Nome_Origem_Log) and a value
+    ''' other than zero are added to the description. The entry is written in the background unless
+    ''' Aguardar; a failure to write it is traced and does not stop the screen.
     ''' </summary>
     Public Sub Gravar_Log(Modulo_Log As Modulo_Log,
                           Origem_Acao As Object,
@@ -31,36 +31,49 @@ Partial Public Module Funcoes_Util_Dados
                           Optional Nome_Origem_Log As String = "",
                           Optional Ordem_Filial As Integer = 0,
                           Optional Ordem_Funcionario As Integer = 0,
-                          Optional Aguardar As Boolean = False)
+                          Optional Aguardar As Boolean = False,
+                          Optional Buscados As String = Nothing,
+                          Optional Filial_Ordem As Integer? = Nothing,
+                          Optional _Forcar_Grava_Filial As Integer? = Nothing)
 
-        If Ordem_Filial = 0 Then Ordem_Filial = Ordem_Atual(Ambiente.Filial_Atual.Instancia)
-        If Ordem_Funcionario = 0 Then Ordem_Funcionario = Ordem_Atual(Ambiente.Usuario_Atual.Instancia)
+        ' Other names some screens give the record's name and the branch.
+        Nome_Origem_Log = If(Buscados, Nome_Origem_Log)
+        Ordem_Filial = If(Filial_Ordem, If(_Forcar_Grava_Filial, Ordem_Filial))
 
-        Dim Campos As New Dictionary(Of String, Object) From {
-            {"Data", Date.Now},
-            {"Modulo", Modulo_Log.ToString()},
-            {"Tela", If(Origem_Acao Is Nothing, "", Origem_Acao.ToString())},
-            {"Codigo_Tela", If(TypeOf Origem_Acao Is [Enum], Convert.ToInt32(Origem_Acao), 0)},
-            {"Tipo", Tipo_Log.ToString()},
-            {"Nivel", Nivel.ToString()},
-            {"Descricao", If(Descricao_Log, "")},
-            {"Ordem_Origem", Ordem_Origem_Log},
-            {"Nome_Origem", If(Nome_Origem_Log, "")},
-            {"Valor", Valor},
-            {"Ordem_Filial", Ordem_Filial},
-            {"Ordem_Funcionario", Ordem_Funcionario},
-            {"Computador", Environment.MachineName}
+        Dim Entrada As New Log_Geral With {
+            .Data_Hora = Date.Now,
+            .Ordem_Filial = If(Ordem_Filial = 0, Ordem_Atual(Ambiente.Filial_Atual.Instancia), Ordem_Filial),
+            .Ordem_Funcionario = If(Ordem_Funcionario = 0, Ordem_Atual(Ambiente.Usuario_Atual.Instancia), Ordem_Funcionario),
+            .Computador = Environment.MachineName,
+            .Modulo = Modulo_Log.ToString(),
+            .Tela = If(Origem_Acao Is Nothing, "", Origem_Acao.ToString()),
+            .Acao = Tipo_Log.ToString(),
+            .Descricao = Descricao_Completa(Nivel, Descricao_Log, Ordem_Origem_Log, Nome_Origem_Log, Valor)
         }
 
         Dim Conexao = Ambiente.Banco_Dados.Conexao_Shop9
         Dim Caminho = Ambiente.Banco_Dados.Caminho_ArqID
-        Dim Escrever As Action = Sub() Escrever_Log(Conexao, Caminho, Campos)
+        Dim Escrever As Action = Sub() Escrever_Log(Conexao, Caminho, Entrada)
         If Aguardar Then
             Escrever()
         Else
             Task.Run(Escrever)
         End If
     End Sub
+
+    ''' <summary>
+    ''' The description of a log entry: the text, then the record (Ordem and name), the value when
+    ''' not zero and the level, e.g. "Alterou um registro [Registro 12 - Caixa 1] [Valor 10,50]
+    ''' [Nível Detalhado]".
+    ''' </summary>
+    Public Function Descricao_Completa(Nivel As Nivel_Log, Descricao_Log As String, Ordem_Origem_Log As Long, Nome_Origem_Log As String, Valor As Decimal) As String
+        Dim Texto As New StringBuilder(If(Descricao_Log, "").Trim())
+        Dim Registro = String.Join(" - ", {If(Ordem_Origem_Log <> 0, "Registro " & Ordem_Origem_Log.ToString(), ""), If(Nome_Origem_Log, "").Trim()}.Where(Function(P) P <> ""))
+        If Registro <> "" Then Texto.Append(" [").Append(Registro).Append("]")
+        If Valor <> 0 Then Texto.Append(" [Valor ").Append(Valor.ToString("N2", New CultureInfo("pt-BR"))).Append("]")
+        Texto.Append(" [Nível ").Append(Nivel.ToString()).Append("]")
+        Return Texto.ToString().Trim()
+    End Function
 
     Private Function Ordem_Atual(Instancia As Object) As Integer
         Try
@@ -71,24 +84,14 @@ Partial Public Module Funcoes_Util_Dados
         End Try
     End Function
 
-    ''' <summary>
-    ''' Inserts the entry, each field into the Log_Geral column of the same name.
-    ''' </summary>
-    Private Sub Escrever_Log(Conexao As String, Caminho_ArqID As String, Campos As Dictionary(Of String, Object))
+    Private Sub Escrever_Log(Conexao As String, Caminho_ArqID As String, Entrada As Log_Geral)
         Try
             Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
-                Dim Linha As New Log_Geral
-                For Each Campo In Campos
-                    Dim P = Propriedade(GetType(Log_Geral), Campo.Key)
-                    If P Is Nothing OrElse Not P.CanWrite Then Continue For
-                    Dim Tipo = If(Nullable.GetUnderlyingType(P.PropertyType), P.PropertyType)
-                    P.SetValue(Linha, If(Campo.Value Is Nothing, Nothing, Convert.ChangeType(Campo.Value, Tipo, CultureInfo.InvariantCulture)), Nothing)
-                Next
-                Contexto.Set(Of Log_Geral)().Add(Linha)
+                Contexto.Set(Of Log_Geral)().Add(Entrada)
                 Contexto.SaveChanges()
             End Using
         Catch ex As Exception
-            Trace.WriteLine("Log não gravado: " & ex.Message & " - " & If(Campos("Descricao"), "").ToString())
+            Trace.TraceWarning("Log não gravado ({0} / {1} / {2}): {3}", Entrada.Modulo, Entrada.Tela, Entrada.Acao, ex.Message)
         End Try
     End Sub
 
