@@ -38,9 +38,6 @@ Public Class DataGridTextColumn
             Dim Ajuste = TryCast(Item, Setter)
             If Ajuste IsNot Nothing Then Destino.Setters.Add(New Setter(Ajuste.Property, Ajuste.Value, Ajuste.TargetName))
         Next
-        For Each Gatilho In Origem.Triggers
-            Destino.Triggers.Add(Gatilho)
-        Next
     End Sub
 
     ''' <summary>A copy of the column's binding with the given text format (the cells' display binding).</summary>
