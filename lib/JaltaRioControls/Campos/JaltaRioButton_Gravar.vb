@@ -58,7 +58,8 @@ Public Class JaltaRioButton_Gravar
 
     Protected Overrides Sub OnClick()
         MyBase.OnClick()
-        Gravar()
+        ' Telas que gravam pelo próprio Click (sem Valida_Gravacao) não ganham o aviso de gravado.
+        If Valida_GravacaoEvent IsNot Nothing Then Gravar()
     End Sub
 
     ''' <summary>Valida e grava pela tela; com Animar, mostra que gravou antes de avisar Gravado_Oculto.</summary>

@@ -289,6 +289,8 @@ Public Class JaltaRioTextBox
             End If
         End If
         MyBase.OnTextChanged(e)
+        ' A caixa de busca pesquisa sozinha 7 segundos depois da última tecla.
+        If IsKeyboardFocusWithin AndAlso String.Equals(Convert.ToString(GetValue(Estilo_JaltaRioTextBoxProperty)), "Busca", StringComparison.OrdinalIgnoreCase) Then Reseta_7_Segundos()
         If IsKeyboardFocusWithin AndAlso (Mensagem_Erro <> "" OrElse Mensagem_Atencao <> "") Then
             Mensagem_Erro = ""
             Mensagem_Atencao = ""
