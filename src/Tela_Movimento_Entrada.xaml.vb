@@ -2136,6 +2136,22 @@ Public Class Tela_Movimento_Entrada
 
     End Sub
 
+    ''' <summary>
+    ''' "Sim" adds this entry's items (those not deleted) to the list of labels to print.
+    ''' </summary>
+    Private Sub _Dialogo_Etiqueta_Dialogo_Concluido(ByVal Dialogo As Dialogo, ByVal e As Dialogo_Concluido_EventArgs) Handles _Dialogo_Etiqueta.Dialogo_Concluido
+
+        If Dialogo.Botao_Selecionado = "Não" Then Exit Sub
+
+        Try
+            Dim Etiquetas As New Classe_Etiquetas_Prod_Serv
+            Etiquetas.Adicionar_Itens_Movimento(Me.Controlador_Movimento.Controlador_Itens.Lista_Sem_Excluidos.Cast(Of Movimento_Item)())
+        Catch ex As Exception
+            Me.Exibir_Dialogo("Atenção", ex.Message, Me.Retorna_Objeto_Foco_Aba_Atual, False)
+        End Try
+
+    End Sub
+
 #End Region
 
 #Region " Botao Importar_XML - Toolbar "

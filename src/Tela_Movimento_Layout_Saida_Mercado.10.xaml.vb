@@ -381,11 +381,11 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
         End If
     End Sub
 
-    Private Sub OnTrocaOperacaoClick(sender As Object, e As RoutedEventArgs)
+    Private Sub OnTrocaOperacaoClick(sender As Object, e As RoutedEventArgs) Handles Button_Troca_Operacao.Click
         Button_Troca_Operacao_Click()
     End Sub
 
-    Private Sub OnTrocaCliForClick(sender As Object, e As RoutedEventArgs)
+    Private Sub OnTrocaCliForClick(sender As Object, e As RoutedEventArgs) Handles Button_Troca_Cli_For.Click
         Button_Troca_Cli_For_Click()
     End Sub
 
@@ -451,6 +451,207 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
     Private Sub OnTicketPdfEmailMouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Ticket_PDF_Email.MouseUp
         B_Ticket_PDF_Email_MouseUp()
+    End Sub
+
+    Private Sub OnNFeMouseUp() Handles B_NFe.MouseUp
+        B_NFe_MouseUp()
+    End Sub
+
+    Private Sub OnTotaisMouseUp() Handles B_Totais.MouseUp
+        B_Totais_MouseUp()
+    End Sub
+
+    Private Sub OnObsFiscaisMouseUp() Handles Obs_Fiscais.MouseUp
+        Obs_Ficais_MouseUp()
+    End Sub
+
+    Private Sub OnEnderecoEntregaMouseUp() Handles Endereco_Entrega.MouseUp
+        Chamar_UC_Endereco_Entrega()
+    End Sub
+
+    Private Sub OnTrocaSimplificadaMouseUp() Handles Troca_Simplificada.MouseUp
+        Chamar_UC_Troca_Simplificada()
+    End Sub
+
+    Private Sub Obs_Ficais_MouseUp()
+        Dim UC_Observacao As New UC_Movimento_Obs_Fiscais(Controlador_Movimento)
+        Exibir_Tela(UC_Observacao, Tela_Raiz, Tela_Em_Si, True)
+        Grava_Log_V2(Acao_INTERMEDIARIO.Tela, "Abriu Observações Fiscais", True, True)
+    End Sub
+
+    Private Sub B_Totais_MouseUp()
+        _UC_Totais = New UC_Movimento_Totais(Me)
+        S9_Funcoes.Modulo_Animacoes.Exibir_Tela(_UC_Totais, Me.Tela_Raiz, Me.Tela_Em_Si)
+        Grava_Log_V2(Acao_INTERMEDIARIO.Tela, "Abriu Tela de Totais", True, True)
+    End Sub
+
+    ''' <summary>
+    ''' Sends the CF-e SAT the way Enviar_NFCe sends the NFC-e: the sale must be saved, not yet
+    ''' synchronised while offline, with valid items and no SAT receipt holding an access key.
+    ''' </summary>
+    Private Sub B_SAT_MouseUp() Handles B_SAT.MouseUp
+        If Controlador_Movimento.Linha.Ordem = 0 Then
+            Exibir_Dialogo("Atenção", "Encontre ou grave uma " & Controlador_Movimento.Entrada_Saida & ".", Retorna_Objeto_Foco_Aba_Atual)
+            Exit Sub
+        ElseIf S9_Ambiente.Ambiente.Banco_Dados.Base_OffLine AndAlso Not Controlador_Movimento.Linha.Alteracoes_Offline Then
+            Exibir_Dialogo("Atenção", "Essa " & Controlador_Movimento.Entrada_Saida & " já foi sincronizada para a base online, não será possível enviar o SAT.", Retorna_Objeto_Foco_Aba_Atual)
+            Exit Sub
+        End If
+
+        Try
+            Verificar_Permissao_Enviar_SAT()
+
+            Dim Erros_Validacao = Controlador_Movimento.Controlador_Itens.Validar_Itens
+            If Not Erros_Validacao Is Nothing AndAlso Erros_Validacao.Count > 0 Then
+                S9_Telas.UC_Movimento_Erro_Item_Nao_Importado.Exibir(Erros_Validacao, Tela_Raiz, Tela_Em_Si, "Itens incorretos", Retorna_Objeto_Foco_Aba_Atual)
+                Exit Sub
+            End If
+
+            Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
+            If Controlador_Movimento.Controlador_Documentos_Fiscais.Tem_Documento("59") AndAlso Controlador_Movimento.Controlador_Documentos_Fiscais.Resumo_Documento("59").Chave_Acesso <> "" Then
+                Exibir_Dialogo("Atenção", "SAT já foi autorizado.", Retorna_Objeto_Foco_Aba_Atual)
+                Exit Sub
+            End If
+
+            Dim Container_Raiz As System.Windows.Controls.Grid = Tela_Raiz
+            Dim Container_Em_Si As System.Windows.Controls.Grid = Tela_Em_Si
+            If Tela_Atalho IsNot Nothing AndAlso Tela_Raiz.Children.Contains(Tela_Atalho) Then
+                Container_Raiz = Tela_Atalho.Tela_Raiz
+                Container_Em_Si = Tela_Atalho.Tela_Em_Si
+            End If
+            Dim Movimento_SAT As Tela_Enviar_SAT = Instancia_Tela_Enviar_SAT(Container_Raiz, Container_Em_Si)
+            Movimento_SAT.Controlador = Controlador_Movimento.Controlador_Movimento_SAT
+            Exibir_Tela(Movimento_SAT, Container_Raiz, Container_Em_Si)
+        Catch ex As Exception
+            Exibir_Dialogo("Atenção", ex.Message, Retorna_Objeto_Foco_Aba_Atual)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The discount and surcharge panels raise the same event into this one handler.
+    ''' </summary>
+    Private Sub _UC_Desconto_Acrescimo_Calcula_Desconto(ByVal Novo_Desconto As S9_Classes.Classe_Novos_Descontos_Acrescimos_Movimento) _
+     Handles _UC_Desconto.Calcula_Desconto_Acrescimo, _UC_Acrescimo.Calcula_Desconto_Acrescimo
+        Confirmar_Calculo_Desconto_Acrescimo(Novo_Desconto)
+    End Sub
+
+    ''' <summary>
+    ''' A sale only spreads and applies the discount or surcharge (cost recalculation is for
+    ''' entries). HideDescontoAcrescimoPanels then runs Depois_Calcula_Acrescimo_Desconto and
+    ''' hides the panels.
+    ''' </summary>
+    Private Sub Confirmar_Calculo_Desconto_Acrescimo(ByVal Novo_Desconto As S9_Classes.Classe_Novos_Descontos_Acrescimos_Movimento)
+        Call Antes_Calcula_Acrescimo_Desconto()
+
+        'Rateia os valores de desconto / acréscimo com base no escolhido
+        _Controlador_Movimento.Linha.Detalhe_Descontos_Sobre_Itens.Rateia_Descontos_Acrescimos_Valor_Com_Novo_Documento(Novo_Desconto)
+
+        'Somente quando desconto / acréscimo sobre itens
+        If S9_Funcoes.Funcoes.Verifica_Lista_Limpa(_Controlador_Movimento.Linha.Detalhe_Descontos_Sobre_Itens) Then
+            Dim Perc_Comissao_Desconto_Banco = _Controlador_Movimento.Controlador_Desconto_Itens.Linha.Linha_Banco_Dados.Percentual_Desconto_Comissao
+            Dim Perc_Comissao_Acrescimo_Banco = _Controlador_Movimento.Controlador_Desconto_Itens.Linha.Linha_Banco_Dados.Percentual_Acrescimo_Comissao
+
+            'Verifica necessidade de recalcular comissão
+            Dim Perc_Comissao_Desconto = _Controlador_Movimento.Recalcula_Comissao(Perc_Comissao_Desconto_Banco, Novo_Desconto.Desconto_Porc_Novo > Novo_Desconto.Desconto_Porc_Antigo)
+            Dim Perc_Comissao_Acrescimo = _Controlador_Movimento.Recalcula_Comissao(Perc_Comissao_Acrescimo_Banco, Novo_Desconto.Acrescimo_Porc_Novo < Novo_Desconto.Acrescimo_Porc_Antigo)
+
+            If Perc_Comissao_Desconto_Banco <> Perc_Comissao_Desconto Or Perc_Comissao_Acrescimo_Banco <> Perc_Comissao_Acrescimo Then
+                'Mantém percentual padrão, irá permitir checagem manual pelo usuário
+                _Controlador_Movimento.Controlador_Desconto_Itens.Linha.Linha_Banco_Dados.Percentual_Desconto_Comissao = _Controlador_Movimento.Controlador_Desconto_Itens.Linha.Percentual_Desconto_Comissao
+                _Controlador_Movimento.Controlador_Desconto_Itens.Linha.Linha_Banco_Dados.Percentual_Acrescimo_Comissao = _Controlador_Movimento.Controlador_Desconto_Itens.Linha.Percentual_Acrescimo_Comissao
+                _Controlador_Movimento.Controlador_Desconto_Itens.Linha.Verificada = False
+            End If
+        End If
+
+        'Nota de saída apenas aplica desconto
+        _Controlador_Movimento.Aplica_Desconto()
+
+        HideDescontoAcrescimoPanels()
+    End Sub
+
+    ''' <summary>
+    ''' Hook for derived screens, empty by default. It runs before the discount or surcharge is
+    ''' spread.
+    ''' </summary>
+    Protected Overridable Sub Antes_Calcula_Acrescimo_Desconto()
+    End Sub
+
+    ''' <summary>
+    ''' Hook for derived screens, empty by default. It runs once the discount or surcharge is
+    ''' applied, before the panels are hidden.
+    ''' </summary>
+    Protected Overridable Sub Depois_Calcula_Acrescimo_Desconto()
+    End Sub
+
+    ''' <summary>
+    ''' Runs once the user confirms the booklet observations. The layout is chosen only after that
+    ''' step.
+    ''' </summary>
+    Private Sub Observacoes_Carne_Confirmou() Handles _UC_Observacoes_Carne.Confirmou
+        ' Only layouts whose type code matches this enum value appear in the booklet search.
+        Dim tipo_Layout As String = Ex_Enumeradores.Ler_Codigo(Enumerador.Layout_Configuravel.Enum_Tipos_Layout.Carne_PIMACO)
+
+        Dim Busca = New Tela_Busca_Basicos(Of Layout_Impressao, Layout_Impressao)(Tela_Raiz, Tela_Em_Si, "Layouts de Carnês - Busca",
+                                                                                  Me._UC_Observacoes_Carne.Text_Observacao_1, Nothing, "", Nothing,
+                                                                                  Function(F) F.Tipo_Layout = tipo_Layout,
+                                                                                  {"Nome", "Ordem", "Formato_Layout"}, "", {"Nome"}, Nothing,
+                                                                                  New Thickness(300, 150, 300, 150), Nothing, False, False, Nothing, Nothing,
+                                                                                  Ambiente.Estilo_Borda_Fundo_Modulos.Padrao, 0, True, True, True, "", Nothing,
+                                                                                  S9DbContext.Modelo_Base.Padrao, Nothing)
+
+        AddHandler Busca.Selecionou_Entidade, AddressOf Busca_Basico_Carne_Selecionou_Entidade
+    End Sub
+
+    Private Sub Busca_Basico_Carne_Selecionou_Entidade(Entidades_Selecionadas As List(Of Layout_Impressao))
+        If Entidades_Selecionadas Is Nothing Then Exit Sub
+        Dim Linha As Layout_Impressao = Entidades_Selecionadas.FirstOrDefault
+        ' A layout format of "M" is passed as the matrix-printer flag.
+        If Not Linha Is Nothing Then Impressao_Carne_Customizada(Linha.Ordem, Linha.Formato_Layout = "M")
+    End Sub
+
+    Private Sub Impressao_Carne_Customizada(Ordem_Layout As Int32, Optional Carne_Matricial As Boolean = False)
+        Dim Tipo_Conta As String = Ex_Enumeradores.Ler_Codigo(Enumerador.Financeiro.Tipos_Conta.Cheque)
+        ' The computer's default booklet printer; if blank the user is asked, and a blank choice
+        ' cancels without any message.
+        Dim Modelo_Impresso As String = S9_Ambiente.Ambiente.Computador_Atual.Impressora_Padrao_Carnes
+        Dim UC_Espera = New Espera_Circular
+
+        If String.IsNullOrWhiteSpace(Modelo_Impresso) Then
+            Modelo_Impresso = Relatorio.Mostrar_Tela_Selecionar_Impressora().Nome
+            If String.IsNullOrWhiteSpace(Modelo_Impresso) Then Exit Sub
+        End If
+        Try
+            Modulo_Animacoes.Exibir_Tela(UC_Espera, Me.Tela_Raiz, Me.Tela_Em_Si, False, 300, 0, True,
+                                         New Animacoes.Opacidade_CallBack(Sub() Modulo_Relatorios.Imprimir_Relatorio_Paginado_v2(Tipos_Relatorio.Tipo_Movimento_Financeiro,
+                                                                                                                                Modelo_Impresso, Tipo_Conta, Ordem_Layout,
+                                                                                                                                False, True, Carne_Matricial)))
+        Catch ex As S9_Excecao.Excecoes.Validacao.Lista_Esta_Vazia
+            ' The wait indicator was already shown, so it is hidden before the message appears.
+            Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
+            ShowNoCarneSelectedDialog()
+        Catch ex As Exception
+            Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
+            Exibir_Dialogo("Atenção", ex.Message, Retorna_Objeto_Foco_Aba_Atual(), False, Nothing)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Nothing leaves the current operation unchanged and writes no log. The log is written
+    ''' before the swap, so it reads the previous operation's name.
+    ''' </summary>
+    Private Sub OnTrocaOperacaoConcluida(Operacao As Operacoes) Handles _UC_Troca_Operacao.Concluiu_Troca
+        If Operacao Is Nothing Then Exit Sub
+
+        Grava_Log_V2(Acao_INTERMEDIARIO.Tela, $"Usada rotina Troca Operação. Operação trocada para: {Operacao.Nome} Operação anterior: {Controlador_Movimento.Controlador_Operacoes.Linha.Nome}", True, True)
+
+        Try
+            Controlador_Movimento.Troca_Operacao(Operacao)
+            Prepara_Aba_Financeiro()
+            ' The flag is set only after every step above succeeds.
+            Controlador_Movimento.Trocou_Operacao = True
+        Catch ex As Exception
+            Exibir_Dialogo("Atenção", ex.Message, If(Not Tela_Atalho_Troca_Aberta, _UC_Movimento_Prod_Serv_Cabecalho.Busca_ProdServ, _Tela_Atalhos_Troca.B_Voltar))
+        End Try
     End Sub
 
 End Class

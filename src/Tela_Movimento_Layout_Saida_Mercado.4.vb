@@ -245,21 +245,21 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     End Sub
 #End Region
 
-    Private Sub B_Trocar_Vendedor1_Click(sender As Object, e As System.Windows.RoutedEventArgs)
+    Private Sub B_Trocar_Vendedor1_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles B_Trocar_Vendedor1.Click
         Me.Trocar_Vendedor1()
     End Sub
 
 #Region "Botões do cabeçalho"
 
-    Protected Sub Atalhos_Troca_MouseUp()
+    Protected Sub Atalhos_Troca_MouseUp() Handles Atalhos_Troca.MouseUp
         Me.Abrir_Tela_Atalhos_Troca()
     End Sub
 
 
-    Private Sub B_Maximizar_Tela_Click(sender As Object, e As RoutedEventArgs)
+    Private Sub B_Maximizar_Tela_Click(sender As Object, e As RoutedEventArgs) Handles B_Maximizar_Tela.Click
         Cabecalho.Maximizar_Restaurar()
     End Sub
-    Private Sub B_Minimizar_Tela_Click(sender As Object, e As RoutedEventArgs)
+    Private Sub B_Minimizar_Tela_Click(sender As Object, e As RoutedEventArgs) Handles B_Minimizar_Tela.Click
         Cabecalho.Minimizar()
     End Sub
     Private Sub B_Fechar_Tela_Click(sender As Object, e As RoutedEventArgs) Handles B_Fechar_Tela.Click
@@ -406,7 +406,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     End Sub
 #End Region
 
-    Private Sub Item_Fechar_Dia_MouseUp()
+    Private Sub Item_Fechar_Dia_MouseUp() Handles Item_Fechar_Dia.MouseUp
 
     End Sub
 

@@ -138,7 +138,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
 #Region "Controlador do Módulo Alterar Preço Unitário"
 
-    Private Sub B_Alterar_Preco_Unitario_MouseUp()
+    Private Sub B_Alterar_Preco_Unitario_MouseUp() Handles B_Alterar_Preco_Unitario.MouseUp
         ' A price change can only be unlocked on a sale already saved. Without the permission the
         ' click does nothing and shows no message.
         If Me.Controlador_Movimento.Linha_Nova Then
@@ -257,7 +257,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
 #Region "Grid_Conteudo_Contas_Atrasadas"
 
-    Private Sub Grid_Conteudo_Contas_Atrasadas_MouseUp(sender As Object, e As MouseButtonEventArgs)
+    Private Sub Grid_Conteudo_Contas_Atrasadas_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles Grid_Conteudo_Contas_Atrasadas.MouseUp
         ' When the configuration disallows viewing overdue accounts, the click is silently
         ' ignored.
         If Not Controlador_Movimento_Tela_Saida.Configuracoes_Movimento.PERMITIR_VER_CONTAS_EM_ATRASO Then
@@ -273,7 +273,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
 #Region "Grid_Conteudo_Reservas"
 
-    Private Sub Grid_Conteudo_Reservas_MouseUp(sender As Object, e As MouseButtonEventArgs)
+    Private Sub Grid_Conteudo_Reservas_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles Grid_Conteudo_Reservas.MouseUp
         Dim Tela As New ScreenControl(Controlador_Movimento, Retorna_Objeto_Foco_Aba_Atual)
         Exibir_Tela(Tela, Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
     End Sub
@@ -282,7 +282,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
 #Region "TextBox_Sequencia"
 
-    Private Sub TextBox_Sequencia_LostFocus(sender As Object, e As RoutedEventArgs)
+    Private Sub TextBox_Sequencia_LostFocus(sender As Object, e As RoutedEventArgs) Handles TextBox_Sequencia.LostFocus
 
         ' An empty box gets the current sale's sequence back, so clearing the field and leaving it
         ' never triggers a lookup. CInt throws on non-numeric text or on values beyond the Integer
@@ -302,7 +302,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
     End Sub
 
-    Private Sub TextBox_Sequencia_KeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub TextBox_Sequencia_KeyDown(sender As Object, e As KeyEventArgs) Handles TextBox_Sequencia.KeyDown
         If e.Key = System.Windows.Input.Key.Enter Then
             ' Moving focus away fires LostFocus, which performs the lookup. Enter therefore both
             ' confirms the number and searches.
@@ -318,7 +318,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
         End If
     End Sub
 
-    Private Sub TextBox_Sequencia_PreviewKeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub TextBox_Sequencia_PreviewKeyDown(sender As Object, e As KeyEventArgs) Handles TextBox_Sequencia.PreviewKeyDown
         If e.Key = Key.Space Then
             e.Handled = True
         End If
@@ -353,7 +353,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
     End Function
 
-    Private Sub Cabecalho_Antes_Fechar(sender As Object, e As ControleTelaEventArgs)
+    Private Sub Cabecalho_Antes_Fechar(sender As Object, e As ControleTelaEventArgs) Handles Cabecalho.Antes_Fechar
 
         ' With AndAlso, the close confirmation is not asked when the password validation already
         ' refused.

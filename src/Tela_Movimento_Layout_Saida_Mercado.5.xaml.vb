@@ -204,7 +204,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
         Chamar_Enviar_NFCe()
     End Sub
 
-    Public Sub B_NFCe_MouseUp()
+    Public Sub B_NFCe_MouseUp() Handles B_NFCe.MouseUp
         ' The returned task is discarded, so callers reaching the send through this path or the
         ' interface do not wait for the screen to close.
         Enviar_NFCe()

@@ -432,7 +432,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 #End Region
 #Region "Cupom"
 
-    Private Sub B_Sangria_MouseUp()
+    Private Sub B_Sangria_MouseUp() Handles Sangria.MouseUp
         Dim Tela As Tela_Caixa_Sangria_v2
 
         ' Caixa_Atual.Ordem 0 means the user entered without choosing a cash register.
@@ -454,7 +454,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
         Me.Menu_Pai.Acoplar(Tela)
     End Sub
 
-    Private Sub B_Fechar_Dia_MouseUp()
+    Private Sub B_Fechar_Dia_MouseUp() Handles Fechar_Dia.MouseUp
         Dim objeto_foco = FocusManager.GetFocusedElement(Me)
         Dim msg$
 
@@ -508,7 +508,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     ''' Any exception from Importar_Itens is shown as a modal with its message instead of
     ''' propagating.
     ''' </summary>
-    Protected Sub B_Importar_Itens_Click()
+    Protected Sub B_Importar_Itens_Click() Handles B_Importar_Itens.MouseUp
         Try
             Importar_Itens()
         Catch ex As Exception
