@@ -30,8 +30,8 @@ Public Class Espera_Circular
     ''' <summary>True once the overlay has been closed.</summary>
     Public Property Fechado As Boolean
 
-    ''' <summary>True while the overlay is shown.</summary>
-    Public ReadOnly Property Ativo As Boolean
+    ''' <summary>True while the overlay is shown (the screens also set it once their own display callback ran).</summary>
+    Public Property Ativo As Boolean
 
     ''' <summary>Turns the ring (False stops it).</summary>
     Public Property Animar As Boolean = True

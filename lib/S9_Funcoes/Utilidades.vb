@@ -11,11 +11,13 @@ Public Module Utilidades
     ''' Porcentagem_Altura_Maxima of the height of Grid_Alvo; Grid_Alvo is shown only when there is a picture. A picture
     ''' that cannot be read leaves both hidden.
     ''' </summary>
-    Public Async Function Tentar_Exibir_Imagem(Of T)(Foto As Task(Of T), Imagem As Image, Porcentagem_Altura_Maxima As Double,
+    Public Async Function Tentar_Exibir_Imagem(Foto As Task, Imagem As Image, Porcentagem_Altura_Maxima As Double,
                                                      Optional Grid_Alvo As FrameworkElement = Nothing) As Task
         Dim Fonte As ImageSource = Nothing
         Try
-            Dim Valor As Object = Await Foto
+            Await Foto
+            Dim Resultado = Foto.GetType().GetProperty("Result")
+            Dim Valor As Object = If(Resultado Is Nothing, Nothing, Resultado.GetValue(Foto))
             Fonte = TryCast(Valor, ImageSource)
             If Fonte Is Nothing AndAlso Valor IsNot Nothing Then
                 Fonte = TryCast(New Conversor_Bytes_Para_Image().Convert(Valor, GetType(ImageSource), Nothing, Nothing), ImageSource)
