@@ -379,7 +379,7 @@ Partial Public MustInherit Class UC_Movimento_Inicio(Of Tipo_Linha As Movimento_
 #Region "Métodos invocados"
 
 
-    Private Sub UC_Movimento_Inicio_V2_Loaded(sender As Object, e As RoutedEventArgs)
+    Private Sub UC_Movimento_Inicio_V2_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         ' A Static local in an instance method is kept per instance. The body therefore runs once
         ' per control, even though WPF raises Loaded again each time the control re-enters the
         ' visual tree.
@@ -446,7 +446,7 @@ Partial Public MustInherit Class UC_Movimento_Inicio(Of Tipo_Linha As Movimento_
         Me.Envia_Sair()
     End Sub
 
-    Private Sub UC_Movimento_Inicio_KeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub UC_Movimento_Inicio_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         ' The key is marked handled up front. Only F5, F11 and Escape keep it handled; every other
         ' key is released at the Else branch so it still reaches the focused control.
         e.Handled = True
@@ -740,6 +740,25 @@ Partial Public MustInherit Class UC_Movimento_Inicio(Of Tipo_Linha As Movimento_
     Private Sub _Tela_Busca_Basica_Operacao_Fechou_Janela() Handles _Tela_Busca_Basica_Operacao.Fechou_Janela
         ' The flag is cleared whenever the window closes, whether or not an operation was picked.
         Me._Buscando_Operacao = False
+    End Sub
+
+    ''' <summary>
+    ''' An empty selection is treated as a cancel. With several entities selected only the first is
+    ''' used; only the screen fields are filled here.
+    ''' </summary>
+    Private Sub _Tela_Busca_Basica_Operacao_Selecionou_Entidade(ByVal Entidades_Selecionada As List(Of Operacoes)) Handles _Tela_Busca_Basica_Operacao.Selecionou_Entidade
+        Me._Buscando_Operacao = False
+        If Entidades_Selecionada.Count = 0 Then
+            Me._Ordem_Operacao = 0
+            Me.Codigo_Operacao = ""
+            Me.Nome_Operacao = ""
+        Else
+            Me.Operacao_Selecionada = Entidades_Selecionada.First
+            Me._Ordem_Operacao = Me.Operacao_Selecionada.Ordem
+            Me.Codigo_Operacao = Me.Operacao_Selecionada.Codigo
+            Me.Nome_Operacao = Me.Operacao_Selecionada.Nome
+            Me.Tipo_Operacao = Me.Operacao_Selecionada.Tipo
+        End If
     End Sub
 
 #End Region
