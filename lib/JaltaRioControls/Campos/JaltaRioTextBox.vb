@@ -1071,7 +1071,7 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly Texto_DisplayProperty As DependencyProperty = DependencyProperty.Register("Texto_Display", GetType(String), GetType(JaltaRioTextBox))
+    Public Shared ReadOnly Texto_DisplayProperty As DependencyProperty = DependencyProperty.Register("Texto_Display", GetType(String), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioTextBox).Titulo = Convert.ToString(e.NewValue)))
     Public Property Texto_Display As String
         Get
             Return CType(GetValue(Texto_DisplayProperty), String)
@@ -2901,7 +2901,7 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly RotuloProperty As DependencyProperty = DependencyProperty.Register("Rotulo", GetType(String), GetType(JaltaRioTextBox))
+    Public Shared ReadOnly RotuloProperty As DependencyProperty = DependencyProperty.Register("Rotulo", GetType(String), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioTextBox).Titulo = Convert.ToString(e.NewValue)))
     Public Property Rotulo As String
         Get
             Return CType(GetValue(RotuloProperty), String)
