@@ -61,9 +61,32 @@ Public Class Tela_Busca_Basicos(Of T As Class, T2 As Class)
                    Optional Mostrar_Botao_Selecionar As Boolean = True,
                    Optional Permitir_Filtro_Inteligente As Boolean = True,
                    Optional Texto_Aviso As String = "",
-                   Optional Tela_Filtro As UIElement = Nothing,
+                   Optional Tela_Filtro As Object = Nothing,
                    Optional Detalhar As S9DbContext.Modelo_Base = S9DbContext.Modelo_Base.Principal,
-                   Optional Classes_Nunca_Serializar As Type() = Nothing)
+                   Optional Classes_Nunca_Serializar As Type() = Nothing,
+                   Optional Busca_Codigo_Prod_Serv As UIElement = Nothing,
+                   Optional Filtro_Inicial As Linq.Expressions.Expression(Of Func(Of T, Boolean)) = Nothing,
+                   Optional Detalhe_da_Busca As String = Nothing,
+                   Optional Valor_Padrao_Filtros As String() = Nothing,
+                   Optional Detalhe_da_Bsuca_Tam As Thickness? = Nothing,
+                   Optional Controle_Busca As UIElement = Nothing,
+                   Optional Grid_Colunas As IEnumerable(Of DataGridColumn) = Nothing,
+                   Optional Versao_Selecionada As Ambiente.Estilo_Borda_Fundo_Modulos? = Nothing,
+                   Optional Tipo_Filtro_Inicial_Padrao As S9DbContext.Modelo_Base? = Nothing,
+                   Optional UC_Filtro_Consulta As Object = Nothing,
+                   Optional Modelo As S9DbContext.Modelo_Base? = Nothing)
+
+        ' The screens name some arguments in other ways; each takes the place of its argument above.
+        Controle_Foco = If(Busca_Codigo_Prod_Serv, Controle_Foco)
+        Expressao_Inicial = If(Filtro_Inicial, Expressao_Inicial)
+        Campo_Texto = If(Detalhe_da_Busca, Campo_Texto)
+        Coluna_Ordenar = If(Valor_Padrao_Filtros, Coluna_Ordenar)
+        Margem = If(Detalhe_da_Bsuca_Tam, Margem)
+        Controle_Retorno = If(Controle_Busca, Controle_Retorno)
+        Colunas = If(Grid_Colunas, Colunas)
+        If Versao_Selecionada.HasValue Then Borda_Fundo = Versao_Selecionada.Value
+        Detalhar = If(Tipo_Filtro_Inicial_Padrao, If(Modelo, Detalhar))
+        Tela_Filtro = If(UC_Filtro_Consulta, Tela_Filtro)
 
         _Tela_Raiz = Tela_Raiz
         _Tela_Em_Si = Tela_Em_Si
@@ -91,7 +114,7 @@ Public Class Tela_Busca_Basicos(Of T As Class, T2 As Class)
         If Xpo_Permitir_Carga_Inicial Then Pesquisar()
     End Sub
 
-    Private Sub Montar_Tela(Titulo As String, Texto_Aviso As String, Tela_Filtro As UIElement, Colunas As IEnumerable(Of DataGridColumn),
+    Private Sub Montar_Tela(Titulo As String, Texto_Aviso As String, Tela_Filtro As Object, Colunas As IEnumerable(Of DataGridColumn),
                             Colunas_Visiveis As String(), Larguras As Double(), Selecao_Multipla As Boolean, Tamanho_Celula As Integer,
                             Mostrar_Botao_Selecionar As Boolean)
         Dim Grade As New Grid With {.Background = Media.Brushes.White}
