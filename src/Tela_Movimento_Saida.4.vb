@@ -79,11 +79,11 @@ Partial Public Class Tela_Movimento_Saida
         End Select
     End Sub
 
-    Private Sub B_Total_Outras_Tabelas_MouseUp()
+    Private Sub B_Total_Outras_Tabelas_MouseUp() Handles B_Total_Outras_Tabelas.MouseUp
         Ver_Preco_Em_Outra_Tabela()
     End Sub
 
-    Private Sub B_Alterar_Preco_Unitario_MouseUp()
+    Private Sub B_Alterar_Preco_Unitario_MouseUp() Handles B_Alterar_Preco_Unitario.MouseUp
         ' Changing the unit price requires a saved movement.
         If Controlador_Movimento.Linha_Nova Then
             Exibir_Dialogo("Atenção", "Esta saída ainda não foi gravada.", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
@@ -135,7 +135,7 @@ Partial Public Class Tela_Movimento_Saida
         Grava_Log_V2(Util.Log.Enum.Acao_INTERMEDIARIO.Edicao_NaoEncontrado, "Abriu a tela de Ver Preço em Outras Tabelas", True, True)
     End Sub
 
-    Public Sub B_Total_Outras_Moedas_MouseUp()
+    Public Sub B_Total_Outras_Moedas_MouseUp() Handles B_Total_Outras_Moedas.MouseUp
         If Ambiente.Seguranca.Habilita_Corporate Then
             Ver_Preco_Em_Outra_Moedas()
         Else

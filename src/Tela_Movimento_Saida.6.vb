@@ -25,7 +25,7 @@ Partial Public Class Tela_Movimento_Saida
     ''' Sends the sale's boletos by e-mail. The checks run in this order and each one stops with a
     ''' dialog. Generation runs with no complementary text.
     ''' </summary>
-    Public Sub B_Boleto_Email_MouseUp()
+    Public Sub B_Boleto_Email_MouseUp() Handles B_Boleto_Email.MouseUp
 
         Dim x_Tela_Raiz As Grid = Tela_Raiz
         Dim x_Tela_Em_Si As Grid = Tela_Em_Si
@@ -130,7 +130,7 @@ Partial Public Class Tela_Movimento_Saida
 
 #Region "Botões Imprimir"
 
-    Public Sub Imprimir_Boleto_Laser_MouseUp()
+    Public Sub Imprimir_Boleto_Laser_MouseUp() Handles Imprimir_Boleto_Laser.MouseUp
         Boleto_Laser()
     End Sub
 
