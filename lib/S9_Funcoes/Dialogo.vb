@@ -176,7 +176,8 @@ Public Class Dialogo
         Montar(Textos_Dos_Estilos(Estilos_Botoes, _Botoes_Estilo, Botoes_Estilos, Estilo_Botoes, Estilo_Botao, Controles_Para_Ocultar_Nome, Icones_Botoes),
                Primeiro_Alinhamento(Alinhamento_Mensagem, _Alinhamento_Mensagem, Alinhamento_Msg, Alinhamento_Texto, Centraliza_Texto, TextAlignment),
                Primeiro_Texto(Nome_Estilo_Borda, _Nome_Estilo_Borda, Raiz_Dialogo_Interno),
-               Fundo, Verdadeiro(B_Fechar_Titulo), Com_Erro)
+               Fundo, Verdadeiro(B_Fechar_Titulo), Com_Erro,
+               If(TypeOf Icone Is [Enum], Icone.ToString(), If(Com_Erro, Icones.Erro.ToString(), "")))
 
         If Com_Erro Then System.Media.SystemSounds.Beep.Play()
         Exibir()
@@ -567,7 +568,7 @@ Public Class Dialogo
     End Sub
 
     Private Sub Montar(Estilos As List(Of String), Alinhamento As TextAlignment, Estilo_Borda As String,
-                       Fundo As Brush, Botao_Fechar_Titulo As Boolean, Com_Erro As Boolean)
+                       Fundo As Brush, Botao_Fechar_Titulo As Boolean, Com_Erro As Boolean, Nome_Icone As String)
         Dim Medida As Size = Medidas(_Tamanho_Dialogo)
         Dim Recursos As FrameworkElement = If(TryCast(_Tela_Raiz, FrameworkElement), Me)
 
@@ -593,6 +594,13 @@ Public Class Dialogo
             AddHandler Fechar.Click, Sub() Concluir("", -1)
             DockPanel.SetDock(Fechar, Dock.Right)
             Cabecalho.Children.Add(Fechar)
+        End If
+        Dim Simbolo As String = Simbolo_Do_Icone(Nome_Icone)
+        If Simbolo <> "" Then
+            Dim Marca As New TextBlock With {.Text = Simbolo, .FontSize = 16, .FontWeight = FontWeights.Bold, .Margin = New Thickness(0, 0, 8, 0),
+                                             .Foreground = If(Nome_Icone = Icones.Erro.ToString(), Brushes.Firebrick, Brushes.SteelBlue)}
+            DockPanel.SetDock(Marca, Dock.Left)
+            Cabecalho.Children.Add(Marca)
         End If
         Cabecalho.Children.Add(New TextBlock With {.Text = _Titulo_Dialogo, .FontSize = 16, .FontWeight = FontWeights.Bold,
                                                    .TextTrimming = TextTrimming.CharacterEllipsis,
@@ -657,6 +665,17 @@ Public Class Dialogo
         If _Funcao_Retorno IsNot Nothing Then _Funcao_Retorno()
         _Conclusao.TrySetResult(Args)
     End Sub
+
+    ''' <summary>The mark shown before the title for an icon name (Informacao, Atencao, Erro, Pergunta).</summary>
+    Private Shared Function Simbolo_Do_Icone(Nome As String) As String
+        Select Case Nome
+            Case Icones.Informacao.ToString() : Return "i"
+            Case Icones.Atencao.ToString() : Return "!"
+            Case Icones.Erro.ToString() : Return "X"
+            Case Icones.Pergunta.ToString() : Return "?"
+        End Select
+        Return ""
+    End Function
 
     Private Shared Function Estilo_Para(Recursos As FrameworkElement, Chave As String, Tipo As Type) As Style
         If String.IsNullOrEmpty(Chave) Then Return Nothing

@@ -18,6 +18,12 @@ Public Class Dialogo_Concluido_EventArgs
         End Get
     End Property
 
+    Public ReadOnly Property Texto_Clicado As String
+        Get
+            Return Botao_Clicado
+        End Get
+    End Property
+
     Public ReadOnly Property Resultado As String
         Get
             Return Botao_Clicado
