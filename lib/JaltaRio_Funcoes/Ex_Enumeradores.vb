@@ -28,7 +28,8 @@ Public Module Ex_Enumeradores
     End Function
 
     <Extension()>
-    Public Function Ler_Codigo(Valor As [Enum]) As Object
+    Public Function Ler_Codigo([Enum] As System.Enum) As Object
+        Dim Valor As System.Enum = [Enum]
         Dim A = Atributo(Valor)
         If A IsNot Nothing Then
             Dim C = Propriedade(A, "Codigo")
@@ -38,7 +39,8 @@ Public Module Ex_Enumeradores
     End Function
 
     <Extension()>
-    Public Function Ler_Nome(Valor As [Enum]) As String
+    Public Function Ler_Nome([Enum] As System.Enum) As String
+        Dim Valor As System.Enum = [Enum]
         Dim A = Atributo(Valor)
         If A IsNot Nothing Then
             Dim N = Propriedade(A, "Nome")
@@ -49,8 +51,8 @@ Public Module Ex_Enumeradores
     End Function
 
     <Extension()>
-    Public Function Ler_Adicional(Valor As [Enum]) As Object
-        Return Propriedade(Atributo(Valor), "Adicional")
+    Public Function Ler_Adicional([Enum] As System.Enum) As Object
+        Return Propriedade(Atributo([Enum]), "Adicional")
     End Function
 
     ''' <summary>
