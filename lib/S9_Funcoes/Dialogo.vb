@@ -64,7 +64,7 @@ Public Class Dialogo
     Private ReadOnly _Conclusao As New TaskCompletionSource(Of Dialogo_Concluido_EventArgs)
     Private _Botao_Inicial As Button
 
-    Public Sub New(Tela_Raiz As System.Windows.UIElement, Tela_Em_Si As System.Windows.UIElement,
+    Public Sub New(Tela_Raiz As System.Windows.UIElement, Optional Tela_Em_Si As System.Windows.UIElement = Nothing,
                    Optional Titulo As String = "", Optional Mensagem As String = "",
                    Optional Botoes As Object = Nothing, Optional Estilos_Botoes As Object = Nothing,
                    Optional Padrao_Escape As Boolean = False, Optional Botao_Padrao As Object = "",
@@ -185,7 +185,7 @@ Public Class Dialogo
 
 #Region "Chamadas das telas"
 
-    Public Shared Function Exibir(Tela_Raiz As System.Windows.UIElement, Tela_Em_Si As System.Windows.UIElement,
+    Public Shared Function Exibir(Tela_Raiz As System.Windows.UIElement, Optional Tela_Em_Si As System.Windows.UIElement = Nothing,
                    Optional Titulo As String = "", Optional Mensagem As String = "",
                    Optional Botoes As Object = Nothing, Optional Estilos_Botoes As Object = Nothing,
                    Optional Padrao_Escape As Boolean = False, Optional Botao_Padrao As Object = "",
@@ -344,7 +344,7 @@ Public Class Dialogo
     End Function
 
     ''' <summary>Shows the dialog and completes when it is closed.</summary>
-    Public Shared Function ExibirAsync(Tela_Raiz As System.Windows.UIElement, Tela_Em_Si As System.Windows.UIElement,
+    Public Shared Function ExibirAsync(Tela_Raiz As System.Windows.UIElement, Optional Tela_Em_Si As System.Windows.UIElement = Nothing,
                    Optional Titulo As String = "", Optional Mensagem As String = "",
                    Optional Botoes As Object = Nothing, Optional Estilos_Botoes As Object = Nothing,
                    Optional Padrao_Escape As Boolean = False, Optional Botao_Padrao As Object = "",

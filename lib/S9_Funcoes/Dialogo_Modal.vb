@@ -79,7 +79,7 @@ Public Class Dialogo_Modal
     End Sub
 
     ''' <summary>Shows the message and waits for the answer; returns the text of the button chosen.</summary>
-    Public Shared Function Mostrar(Titulo As String, Mensagem As String, Optional Retorno_Foco As Object = Nothing,
+    Public Shared Function Mostrar(Titulo As String, Optional Mensagem As String = "", Optional Retorno_Foco As Object = Nothing,
                                    Optional Botoes As Object = Nothing, Optional Estilos_Botoes As Object = Nothing,
                                    Optional Padrao_Escape As Boolean = False, Optional Botao_Padrao As Object = "",
                                    Optional Tamanho As Tamanhos_Dialogo_Modal = S9_Funcoes.Tamanhos_Dialogo_Modal.Padrao,
