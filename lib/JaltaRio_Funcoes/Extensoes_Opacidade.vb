@@ -47,4 +47,14 @@ Public Module Extensoes_Opacidade
         Ocultar(DirectCast(Elemento, UIElement), Tempo, Atraso, callback, Alterar_Visibilidade)
     End Sub
 
+    <Extension()>
+    Public Sub Exibir(Elemento As ContentControl, Optional Tempo As Integer = 200, Optional Atraso As Integer = 0, Optional callback As Opacidade_CallBack = Nothing, Optional Alterar_Visibilidade As Boolean = True)
+        Exibir(DirectCast(Elemento, UIElement), Tempo, Atraso, callback, Alterar_Visibilidade)
+    End Sub
+
+    <Extension()>
+    Public Sub Ocultar(Elemento As ContentControl, Optional Tempo As Integer = 200, Optional Atraso As Integer = 0, Optional callback As Opacidade_CallBack = Nothing, Optional Alterar_Visibilidade As Boolean = True)
+        Ocultar(DirectCast(Elemento, UIElement), Tempo, Atraso, callback, Alterar_Visibilidade)
+    End Sub
+
 End Module
