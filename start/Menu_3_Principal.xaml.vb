@@ -1,0 +1,105 @@
+Imports JaltaRioControls
+Imports S9_Ambiente
+Imports S9_Ambiente.Enumerador.Movimento.Telas
+Imports S9_Funcoes.Seguranca
+Imports S9_Telas
+
+''' <summary>
+''' The main window: the main menu with the screens the program offers. The screens find it by reflection on
+''' Application.Current.MainWindow (the "Menu_3" name, Menu_Principal, the SubMenu_* items, Fechar_Todas_Janelas).
+''' Nothing opens before the licence checks have passed.
+''' </summary>
+Public Class Menu_3_Principal
+
+    Public ReadOnly Property SubMenu_Movimento_Entradas As New JaltaRioMenu_Principal_Item With {.Name = "SubMenu_Movimento_Entradas", .Header = "Entradas"}
+    Public ReadOnly Property SubMenu_Movimento_Encomendas_Encomendas As New JaltaRioMenu_Principal_Item With {.Name = "SubMenu_Movimento_Encomendas_Encomendas", .Header = "Encomendas"}
+    Public ReadOnly Property SubMenu_Cad_ProdServ As New JaltaRioMenu_Principal_Item With {.Name = "SubMenu_Cad_ProdServ", .Header = "Produtos e Serviços"}
+    Public ReadOnly Property SubMenu_Cad_Relatorios_CliFor_Cred_Cli As New JaltaRioMenu_Principal_Item With {.Name = "SubMenu_Cad_Relatorios_CliFor_Cred_Cli", .Header = "Créditos de Clientes"}
+
+    Private Sub Menu_3_Principal_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+        Menu_Principal.Conteudo_Inicial = New Menu_UC_Boas_Vindas
+
+        If Not Verificacao_Licenca.Verificar(Menu_Principal) Then
+            Application.Current.Shutdown()
+            Exit Sub
+        End If
+
+        Montar_Menu()
+    End Sub
+
+    ''' <summary>
+    ''' The menu: one line per screen (the item it sits under, its title, its security name, how it is built). A screen
+    ''' joins the menu when its files come into the build.
+    ''' </summary>
+    Private Sub Montar_Menu()
+        Menu_Principal.Movimento.Items.Add(SubMenu_Movimento_Entradas)
+        Menu_Principal.Movimento.Items.Add(SubMenu_Movimento_Encomendas_Encomendas)
+        Menu_Principal.Cadastros.Items.Add(SubMenu_Cad_ProdServ)
+        Menu_Principal.Cadastros.Items.Add(SubMenu_Cad_Relatorios_CliFor_Cred_Cli)
+
+        Entrada(Menu_Principal.Escritorio, "Número de Série", "Licenca_Senha", Function() New Tela_Informar_Numero_Serie(Controlador_Geral(), True))
+    End Sub
+
+    Private Shared Function Controlador_Geral() As S9_Classes.Classe_Geral
+        Dim Controlador As New S9_Classes.Classe_Geral
+        Controlador.Acha_Ordem1()
+        Return Controlador
+    End Function
+
+    ''' <summary>Adds a menu entry under Item that opens the screen Criar builds.</summary>
+    Private Sub Entrada(Item As JaltaRioMenu_Principal_Item, Titulo As String, Seguranca As String, Criar As Func(Of JaltaRioTela_Acoplavel))
+        Dim Sub_Item As New JaltaRioMenu_Principal_Item With {.Header = Titulo}
+        AddHandler Sub_Item.Click, Sub(s, a)
+                                       a.Handled = True
+                                       Abrir(Item, Titulo, Seguranca, Criar)
+                                   End Sub
+        Item.Items.Add(Sub_Item)
+    End Sub
+
+    ''' <summary>
+    ''' Opens a screen as the screens open each other: the user's permission for it, the screen, Configurar with the
+    ''' menu and the item it came from, docked in the work area. A screen of that title already open comes back.
+    ''' </summary>
+    Public Sub Abrir(Item As JaltaRioMenu_Principal_Item, Titulo As String, Seguranca As String, Criar As Func(Of JaltaRioTela_Acoplavel))
+        If Not Classe_Segurancas.Consultar_Seguranca(Ambiente.Usuario_Atual.Instancia.Ordem, Seguranca, Classe_Segurancas.Tipo_Funcao.Acessar, Menu_Principal, "", True) Then Exit Sub
+
+        Dim Aberta = Item.Miniaturas.FirstOrDefault(Function(M) M.Tela.Titulo = Titulo)
+        If Aberta IsNot Nothing Then
+            Aberta.Exibir()
+            Exit Sub
+        End If
+
+        Dim Tela = Criar()
+        Tela.Configurar(Menu_Principal, Item, Titulo, False)
+        Menu_Principal.Acoplar(Tela)
+    End Sub
+
+    ''' <summary>
+    ''' Closes the open screens before the user is switched (Shift+F6 on the movement screens): the docked ones
+    ''' (Acopladas), the undocked ones (Desacopladas) and, with Movimento, the movement screens too. Returns whether
+    ''' the user switch is now shown: this program has no login screen, so it never is.
+    ''' </summary>
+    Public Function Fechar_Todas_Janelas(Acopladas As Boolean, Desacopladas As Boolean, Movimento As Boolean, Tipo_Tela As Telas_Movimento) As Boolean
+        Dim Itens = {Menu_Principal.Escritorio, Menu_Principal.Movimento, Menu_Principal.Cadastros}
+        Dim Telas = Todas_Miniaturas(Itens).Select(Function(M) M.Tela).Distinct().ToList()
+        For Each Tela In Telas
+            If Tela.Acoplado AndAlso Not Acopladas Then Continue For
+            If Not Tela.Acoplado AndAlso Not Desacopladas Then Continue For
+            If Not Movimento AndAlso Tela.GetType().Name.StartsWith("Tela_Movimento") Then Continue For
+            Tela.Fechar()
+        Next
+        Return False
+    End Function
+
+    Private Shared Iterator Function Todas_Miniaturas(Itens As IEnumerable) As IEnumerable(Of JaltaRioMiniatura)
+        For Each Item In Itens.OfType(Of JaltaRioMenu_Principal_Item)()
+            For Each Miniatura In Item.Miniaturas.ToList()
+                Yield Miniatura
+            Next
+            For Each Miniatura In Todas_Miniaturas(Item.Items)
+                Yield Miniatura
+            Next
+        Next
+    End Function
+
+End Class

@@ -1,0 +1,35 @@
+Imports S9_Ambiente
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports Xunit
+
+Public Class Licenca_Testes
+
+    Private Shared Function Licenca_Preenchida() As Classe_Geral
+        Dim Controlador As New Classe_Geral
+        Controlador.Linha = New Geral With {.Ordem = 1, .Nome_Empresa = "Empresa", .Cod_Empresa = "001",
+                                            .Numero_Serie_Completo = "ABC123DEF4561234", .Codigo_Liberacao = "XYZ",
+                                            .Codigo_Liberacao_Fiscal = "XYZ", .Corporate = True, .Corporate_Plus = True,
+                                            .Data_Validade_Corporate = Date.Today.AddDays(30)}
+        Return Controlador
+    End Function
+
+    <Fact>
+    Public Sub Numero_Serie_E_Codigo_De_Liberacao_Sao_Recusados()
+        Dim Controlador = Licenca_Preenchida()
+        Dim Serie = Assert.Throws(Of Tela_Informar_Serie_Incorreta_Exception)(Sub() Controlador.Gravar_Linha(False, False, True))
+        Assert.Equal("Número de Série", Serie.Nome_Campo)
+        Dim Codigo = Assert.Throws(Of Tela_Informar_Codigo_Liberacao_Incorreta_Exception)(Sub() Controlador.Gravar_Linha(True, True, False))
+        Assert.Equal("Código de Liberação Fiscal", Codigo.Nome_Campo)
+    End Sub
+
+    <Fact>
+    Public Sub Edicao_Nao_Se_Liga_Sem_Licenca_Confirmada()
+        Ambiente.Seguranca.Habilita_Corporate = True
+        Ambiente.Seguranca.Habilita_Corporate_Plus = True
+        Licenca_Preenchida().Aplicar_Edicao(False)
+        Assert.False(Ambiente.Seguranca.Habilita_Corporate)
+        Assert.False(Ambiente.Seguranca.Habilita_Corporate_Plus)
+    End Sub
+
+End Class
