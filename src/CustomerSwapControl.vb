@@ -92,7 +92,7 @@ Partial Public MustInherit Class CustomerSwapControl
     ' Set before the search screen opens so the LostFocus it causes does not start a code lookup
     ' while the user is still choosing.
     _Buscando_Cliente = True
-    _Tela_Busca_Cliente = New Tela_Busca_Simples(Of S9DbContext, Cli_For, View_Cli_For_MovimentoBase, Classe_Cli_For, Tela_Cli_For)("" & Titulo_Busca & " - " & "Busca", {"Busca_Simples_CliFor", "Busca_Media_CliFor", "Busca_Completa_CliFor"}, "Estilo_Expander_Busca_Movimento", "Estilo_Borda_Externa_Movimento", "Nome", New SearchCriteria, Nothing, Nothing, True, False, Nothing, "", "Últimos Acessados", Nothing, True, Nothing, False, S9_Ambiente.Ambiente.Versao_Shop.Simular_Db_Shop, New Classe_Cli_For_Movimento, Nothing, Nothing, "", Nothing)
+    _Tela_Busca_Cliente = New Tela_Busca_Simples(Of S9DbContext, Cli_For, View_Cli_For_MovimentoBase, Classe_Cli_For, Tela_Cli_For)("" & Titulo_Busca & " - " & "Busca", {"Busca_Simples_CliFor", "Busca_Media_CliFor", "Busca_Completa_CliFor"}, "Estilo_Expander_Busca_Movimento", "Estilo_Borda_Externa_Movimento", "Nome", New CustomerSupplierSearchFilterView, Nothing, Nothing, True, False, Nothing, "", "Últimos Acessados", Nothing, True, Nothing, False, S9_Ambiente.Ambiente.Versao_Shop.Simular_Db_Shop, New Classe_Cli_For_Movimento, Nothing, Nothing, "", Nothing)
 
     ' Photos are only loaded in the full layout, so the flag follows every template switch and the
     ' initial layout.
