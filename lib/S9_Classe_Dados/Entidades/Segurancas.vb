@@ -76,34 +76,64 @@ Public Class Segurancas
         End Set
     End Property
 
-    Private _Initialize_Grupo As String
-    Public Property Initialize_Grupo As String
+    Private _Funcionario As Integer
+    ''' <summary>Ordem of the employee the right belongs to.</summary>
+    Public Property Funcionario As Integer
         Get
-            Return _Initialize_Grupo
+            Return _Funcionario
         End Get
-        Set(value As String)
-            SetProperty(_Initialize_Grupo, value)
+        Set(value As Integer)
+            SetProperty(_Funcionario, value)
         End Set
     End Property
 
-    Private _Initialize_Opcao As String
-    Public Property Initialize_Opcao As String
+    Private _Codigo As Integer
+    ''' <summary>Code of the security item (a screen group or a single option) the right is about.</summary>
+    Public Property Codigo As Integer
         Get
-            Return _Initialize_Opcao
+            Return _Codigo
         End Get
-        Set(value As String)
-            SetProperty(_Initialize_Opcao, value)
+        Set(value As Integer)
+            SetProperty(_Codigo, value)
         End Set
     End Property
 
-    Private _Seta_Funcionario As String
-    Public Property Seta_Funcionario As String
+    Private _Grupo As String = ""
+    Public Property Grupo As String
         Get
-            Return _Seta_Funcionario
+            Return _Grupo
         End Get
         Set(value As String)
-            SetProperty(_Seta_Funcionario, value)
+            SetProperty(_Grupo, value)
         End Set
     End Property
+
+    Private _Opcao As Boolean
+    ''' <summary>True when the item is a single option of the system rather than a screen group.</summary>
+    Public Property Opcao As Boolean
+        Get
+            Return _Opcao
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Opcao, value)
+        End Set
+    End Property
+
+    Public Sub Seta_Funcionario(Funcionario As Integer)
+        Me.Funcionario = Funcionario
+    End Sub
+
+    ''' <summary>Item: a security item of S9_Funcoes (its Codigo and Grupo).</summary>
+    Public Sub Initialize_Opcao(Item As Object)
+        Codigo = CInt(Item.Codigo)
+        Grupo = CStr(Item.Grupo)
+        Opcao = True
+    End Sub
+
+    Public Sub Initialize_Grupo(Codigo As Integer, Grupo As String)
+        Me.Codigo = Codigo
+        Me.Grupo = Grupo
+        Opcao = False
+    End Sub
 
 End Class

@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports System.Windows
 Imports System.Windows.Media
 Imports S9_Ambiente
@@ -103,37 +102,13 @@ Namespace Seguranca
         ''' <summary>The rights of the employee on the screen; Nothing when the screen has no entry for the employee.</summary>
         Public Shared Function Ler_Direitos(Funcionario As Integer, Tela As String) As Direitos_Seguranca
             Dim Item As Item_Seguranca = Segurancas_Existentes.Instancia.Localizar(Tela)
+            If Item Is Nothing Then Return Nothing
             Using Contexto As S9DbContext = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID, False)
-                For Each Entrada As Segurancas In Contexto.Set(Of Segurancas)().ToList()
-                    If Inteiro(Valor(Entrada, "Funcionario")) = Funcionario AndAlso Da_Tela(Entrada, Tela, Item) Then
-                        Return New Direitos_Seguranca With {.Gravar = Entrada.Gravar, .Alterar = Entrada.Alterar, .Apagar = Entrada.Apagar}
-                    End If
-                Next
+                Dim Entrada As Segurancas = Contexto.Set(Of Segurancas)().FirstOrDefault(
+                    Function(S) S.Funcionario = Funcionario AndAlso S.Codigo = Item.Codigo AndAlso S.Opcao = Item.Opcao AndAlso (S.Opcao OrElse S.Grupo = Item.Grupo))
+                If Entrada Is Nothing Then Return Nothing
+                Return New Direitos_Seguranca With {.Gravar = Entrada.Gravar, .Alterar = Entrada.Alterar, .Apagar = Entrada.Apagar}
             End Using
-            Return Nothing
-        End Function
-
-        ''' <summary>Whether the entry is the screen's: by the screen name it keeps, or by the code (and group) of its item.</summary>
-        Private Shared Function Da_Tela(Entrada As Object, Tela As String, Item As Item_Seguranca) As Boolean
-            Dim Nome As Object = Valor(Entrada, "Tela")
-            If TypeOf Nome Is String Then Return String.Equals(CStr(Nome), Tela, StringComparison.OrdinalIgnoreCase)
-            If Item Is Nothing Then Return False
-            Dim Grupo As Object = Valor(Entrada, "Grupo_Sistema")
-            If Grupo IsNot Nothing Then
-                Return Inteiro(Valor(Grupo, "Codigo")) = Item.Codigo AndAlso String.Equals(Convert.ToString(Valor(Grupo, "Grupo")), Item.Grupo)
-            End If
-            Dim Opcao As Object = Valor(Entrada, "Opcao_Sistema")
-            Return Opcao IsNot Nothing AndAlso Inteiro(Valor(Opcao, "Codigo")) = Item.Codigo
-        End Function
-
-        Private Shared Function Valor(Objeto As Object, Nome As String) As Object
-            If Objeto Is Nothing Then Return Nothing
-            Dim Propriedade As PropertyInfo = Objeto.GetType().GetProperty(Nome)
-            Return If(Propriedade Is Nothing, Nothing, Propriedade.GetValue(Objeto))
-        End Function
-
-        Private Shared Function Inteiro(V As Object) As Integer
-            Return If(V IsNot Nothing AndAlso IsNumeric(V), CInt(V), Integer.MinValue)
         End Function
 
         ''' <summary>The standard refusal: "O funcionário 'X' não tem permissão para alterar em Cli For."</summary>
@@ -150,8 +125,8 @@ Namespace Seguranca
         End Function
 
         Private Shared Function Apelido_Usuario() As String
-            Dim Usuario As Object = Ambiente.Usuario_Atual.Instancia
-            Return Convert.ToString(Valor(Usuario, "Apelido"))
+            Dim Usuario As Funcionarios = TryCast(Ambiente.Usuario_Atual.Instancia, Funcionarios)
+            Return If(Usuario Is Nothing, "", Usuario.Apelido)
         End Function
 
         ''' <summary>Shows the refusal over the screen holding the component (its Tela_Raiz/Tela_Em_Si), or in a window.</summary>
