@@ -46,10 +46,23 @@ Public Class Verificacao_Licenca
             Aviso.ShowDialog()
         End If
 
-        ' 4. Per-branch release (Classe_Liberacao_Sistema_Por_Filial.Validar_Liberacao_Por_Filial) and
-        ' 5. active users (Tela_Usuarios_Ativos) join here when their screens are in the build; until then the program
-        ' does not go on past this point.
-        Return False
+        ' 4. Per-branch release (Classe_Liberacao_Sistema_Por_Filial.Validar_Liberacao_Por_Filial) joins here when its
+        ' screen (Tela_Liberacao_Por_Filial) is in the build; until then the program does not go on past this point.
+        Dim Liberacao_Por_Filial_Verificada As Boolean = False
+        If Not Liberacao_Por_Filial_Verificada Then Return False
+
+        ' 5. Active users: with the licence's users all connected elsewhere, the list of them is shown (where they can
+        ' be disconnected); still full after it, the program closes. Then this computer's session is written.
+        Dim Usuarios As New Classe_Usuarios_Ativos(Classe_Usuarios_Ativos.Tipos_Sistema.Shop9)
+        If Controlador.Linha.Usuarios > 0 AndAlso Usuarios.Qtde_Outros_Usuarios() >= Controlador.Linha.Usuarios Then
+            Dim Tela_Usuarios As New Tela_Usuarios_Ativos
+            Tela_Usuarios.Configurar(Menu, Menu.Escritorio, "Usuários Ativos", True)
+            Menu.Desacoplar(Tela_Usuarios)
+            If Usuarios.Qtde_Outros_Usuarios() >= Controlador.Linha.Usuarios Then Return False
+        End If
+        Usuarios.Registrar_Sessao()
+
+        Return True
     End Function
 
 End Class

@@ -3,9 +3,12 @@ Imports System.Windows
 Imports System.Windows.Media
 Imports JaltaRioControls
 
+' In the global namespace so that every screen finds it without an Imports line.
+Namespace Global
+
 ''' <summary>
-''' Fechar(Perguntar) of the dockable screens as the licence screens call it (Fechar(False): close without asking),
-''' until JaltaRioTela_Acoplavel has it itself.
+''' Fechar(Perguntar) of the dockable screens as they call it (Fechar(False): close without asking), until
+''' JaltaRioTela_Acoplavel has it itself.
 ''' </summary>
 Public Module Extensoes_Tela_Acoplavel
 
@@ -32,3 +35,5 @@ Public Module Extensoes_Tela_Acoplavel
     End Function
 
 End Module
+
+End Namespace
