@@ -38,7 +38,7 @@ Partial Public Class Tela_Cli_For
         Dim ctrl_Nome_Campo_Controle As JaltaRioControls.IControle_Text_Align = B_Novo
         ' Screen area that holds the field to focus. Branches for fields on other tabs replace it
         ' so the dialog handler can reach that tab.
-        Dim UC_Cadastral_Pai As UC_Base = _UC_Cadastrais
+        Dim UC_Cadastral_Pai As UserControl = _UC_Cadastrais
         Dim Tela_Msg As Dialogo = Nothing
 
         Try

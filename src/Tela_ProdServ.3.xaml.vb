@@ -29,7 +29,7 @@ Partial Public Class Tela_ProdServ
         ' Ctrl_Bar and UC_Ativo name the control and panel tied to the failing field. They keep
         ' these defaults when a field name matches no Case below.
         Dim Ctrl_Bar As System.Windows.UIElement = B_Novo
-        Dim UC_Ativo As User_Control = _UC_Cadastrais
+        Dim UC_Ativo As UserControl = _UC_Cadastrais
 
         Try
 
