@@ -153,7 +153,7 @@ Partial Public Class AccountEntryScreen
     ''' re-added to the visual tree. The body must run only on the first load, so that tracking is
     ''' not restarted and the default entry data is not reloaded over the user's edits.
     ''' </summary>
-    Private Sub Tela_Contas_Receber_Lancamento_Loaded(sender As Object, e As RoutedEventArgs)
+    Private Sub Tela_Contas_Receber_Lancamento_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         ' A Static local in an instance method is kept per instance. Each new screen therefore
         ' runs its first-load setup once, while repeat Loaded events on the same screen are
         ' ignored.

@@ -384,7 +384,7 @@ Partial Public MustInherit Class MovementScreenBase
         End Try
     End Sub
 
-    Private Sub B_Documentos_MouseUp()
+    Private Sub B_Documentos_MouseUp() Handles B_Documentos.Click
 
         ' Documents are linked by the movement's Ordem, so an unsaved movement is refused. Offline
         ' mode is refused as well.
@@ -411,17 +411,17 @@ Partial Public MustInherit Class MovementScreenBase
     ''' Focus goes to the display text block, and the click is marked handled so the text box does
     ''' not take it.
     ''' </summary>
-    Private Sub TextBlock_Seq_Geral_PreviewMouseDown(sender As Object, e As RoutedEventArgs)
+    Private Sub TextBlock_Seq_Geral_PreviewMouseDown(sender As Object, e As RoutedEventArgs) Handles TextBlock_Seq_Geral.PreviewMouseDown
         TextBlockExibicao_Sequencia.Focus()
         e.Handled = True
     End Sub
 
-    Private Sub TextBox_Sequencia_PreviewKeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub TextBox_Sequencia_PreviewKeyDown(sender As Object, e As KeyEventArgs) Handles TextBox_Sequencia.PreviewKeyDown
         ' Space is blocked here because the digit filter in PreviewTextInput is not raised for it.
         If e.Key = Key.Space Then e.Handled = True
     End Sub
 
-    Private Sub TextBox_Sequencia_Preview_MouseDown(sender As Object, e As RoutedEventArgs)
+    Private Sub TextBox_Sequencia_Preview_MouseDown(sender As Object, e As RoutedEventArgs) Handles TextBox_Sequencia.PreviewMouseDown
         e.Handled = True
     End Sub
 
@@ -447,7 +447,7 @@ Partial Public MustInherit Class MovementScreenBase
     ''' A blank box is refilled with the current sequence, and an unchanged number exits. Only a
     ''' different number calls Editar to jump to that movement.
     ''' </summary>
-    Private Sub TextBox_Sequencia_LostFocus(sender As Object, e As RoutedEventArgs)
+    Private Sub TextBox_Sequencia_LostFocus(sender As Object, e As RoutedEventArgs) Handles TextBox_Sequencia.LostFocus
         If String.IsNullOrEmpty(TextBox_Sequencia.Text) Then TextBox_Sequencia.Text = CStr(Me.Controlador_Movimento.Linha.Sequencia)
         If String.IsNullOrEmpty(TextBox_Sequencia.Text) = False Then
             If CInt(TextBox_Sequencia.Text) = Me.Controlador_Movimento.Linha.Sequencia Then Exit Sub
@@ -455,13 +455,13 @@ Partial Public MustInherit Class MovementScreenBase
         Me.Editar(TextBox_Sequencia.Text, True, TextBox_Sequencia.Text, False)
     End Sub
 
-    Private Sub TextBox_Sequencia_PreviewTextInput(sender As Object, e As TextCompositionEventArgs)
+    Private Sub TextBox_Sequencia_PreviewTextInput(sender As Object, e As TextCompositionEventArgs) Handles TextBox_Sequencia.PreviewTextInput
         ' Verifica_Tecla_Integer returns "" for a character that is not accepted, and that input
         ' is swallowed.
         If Verifica_Tecla_Integer(CChar(e.Text)) = "" Then e.Handled = True
     End Sub
 
-    Private Sub TextBox_Sequencia_KeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub TextBox_Sequencia_KeyDown(sender As Object, e As KeyEventArgs) Handles TextBox_Sequencia.KeyDown
         ' Enter moves focus on, which raises LostFocus and so performs the jump. Escape undoes the
         ' typed edit instead.
         If e.Key = Key.Enter Then

@@ -328,7 +328,7 @@ Partial Public MustInherit Class MovementScreenBase
         B_NFe_MouseUp()
     End Sub
 
-    Public Sub B_NFe_MouseUp()
+    Public Sub B_NFe_MouseUp() Handles B_NFe.MouseUp
         If Me.Controlador_Movimento.Linha_Nova Then
             Exibir_Dialogo("Atenção", "Encontre ou grave uma " & Controlador_Movimento.Entrada_Saida & ".", Retorna_Objeto_Foco_Aba_Atual(), False, Nothing)
             Exit Sub

@@ -361,7 +361,7 @@ Partial Public MustInherit Class MovementScreenBase
     ''' <summary>
     ''' Starts the send and discards the Task, so the caller returns before the send screen closes.
     ''' </summary>
-    Public Sub B_NFCe_MouseUp()
+    Public Sub B_NFCe_MouseUp() Handles B_NFCe.MouseUp
         Me.Enviar_NFCe()
     End Sub
 

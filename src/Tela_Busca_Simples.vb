@@ -460,7 +460,7 @@ Public Class Tela_Busca_Simples(Of Tipo_Contexto As S9DbContext, Entidade As {Ne
 #End Region
 
 #Region "Métodos que implementam propriedades abstratas"
-    Private Sub Tela_Busca_Simples_KeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub Tela_Busca_Simples_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         ' While an edit screen is opening, no key is handled here and the event keeps routing.
         If Abrindo_Selecao Then Exit Sub
         ' Keys are marked handled up front. Case Else clears the flag so unlisted keys keep
@@ -525,7 +525,7 @@ Public Class Tela_Busca_Simples(Of Tipo_Contexto As S9DbContext, Entidade As {Ne
         End If
     End Sub
 
-    Private Sub Tela_Busca_Simples_Loaded(sender As Object, e As RoutedEventArgs)
+    Private Sub Tela_Busca_Simples_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         ' _Controle is set only by Abrir_Selecao, so selection setup is deferred until the control
         ' is loaded. It runs again on every Loaded, always with Fechar_Ao_Sair False and buttons
         ' shown.
@@ -679,7 +679,7 @@ Public Class Tela_Busca_Simples(Of Tipo_Contexto As S9DbContext, Entidade As {Ne
         Call Remove_Janela(False, Nothing)
     End Sub
 
-    Private Sub Botoes_Controle_Tela_Antes_Fechar(sender As Object, e As ControleTelaEventArgs)
+    Private Sub Botoes_Controle_Tela_Antes_Fechar(sender As Object, e As ControleTelaEventArgs) Handles Botoes_Controle_Tela.Antes_Fechar
         If e.Handled Then Exit Sub
 
         If Not Tela_Em_Si.IsEnabled Then

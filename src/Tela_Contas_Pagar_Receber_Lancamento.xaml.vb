@@ -141,7 +141,7 @@ Partial Public Class AccountEntryScreen
 
     End Sub
 
-    Private Sub Tela_Contas_Pagar_Receber_Lancamento_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Input.KeyEventArgs)
+    Private Sub Tela_Contas_Pagar_Receber_Lancamento_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Input.KeyEventArgs) Handles Me.KeyUp
         ' F7/F8 only move the grid selection and set this flag. The selected entry is loaded once,
         ' when the key is released, so holding the key scrolls through rows without loading each
         ' one.
@@ -152,12 +152,12 @@ Partial Public Class AccountEntryScreen
 
     End Sub
 
-    Private Sub Tela_Contas_Pagar_Receber_Lancamento_SizeChanged(ByVal sender As Object, ByVal e As System.Windows.SizeChangedEventArgs)
+    Private Sub Tela_Contas_Pagar_Receber_Lancamento_SizeChanged(ByVal sender As Object, ByVal e As System.Windows.SizeChangedEventArgs) Handles Me.SizeChanged
         ' Any resize closes the search panel.
         ToggleButton_Busca.IsChecked = False
     End Sub
 
-    Private Sub Tela_Contas_Pagar_Receber_Lancamento_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.KeyEventArgs)
+    Private Sub Tela_Contas_Pagar_Receber_Lancamento_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.KeyEventArgs) Handles Me.KeyDown
 
         ' Every key starts as handled. Case Else clears the flag so keys without a shortcut still
         ' reach the focused control.

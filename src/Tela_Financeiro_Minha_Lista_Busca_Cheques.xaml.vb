@@ -560,7 +560,7 @@ Public Class Tela_Financeiro_Minha_Lista_Busca_Cheques
     End Sub
 
 
-    Private Sub Tela_Financeiro_Minha_Lista_Busca_Cheques_Loaded(sender As Object, e As Windows.RoutedEventArgs)
+    Private Sub Tela_Financeiro_Minha_Lista_Busca_Cheques_Loaded(sender As Object, e As Windows.RoutedEventArgs) Handles Me.Loaded
 
         ' WPF can raise Loaded more than once, for example when the screen is placed back in the
         ' visual tree. A Static local in an instance method is kept per instance, so focus is
@@ -578,7 +578,7 @@ Public Class Tela_Financeiro_Minha_Lista_Busca_Cheques
     ''' <summary>
     ''' Escape closes the screen only while the cancel button is enabled.
     ''' </summary>
-    Private Sub Tela_Financeiro_Minha_Lista_Busca_Cartoes_PreviewKeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub Tela_Financeiro_Minha_Lista_Busca_Cartoes_PreviewKeyDown(sender As Object, e As KeyEventArgs) Handles Me.PreviewKeyDown
 
         Select Case e.Key
             Case Input.Key.Escape

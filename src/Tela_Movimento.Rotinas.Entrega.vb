@@ -51,7 +51,7 @@ Partial Public MustInherit Class MovementScreenBase
 
     End Sub
 
-    Protected Sub Atalhos_Troca_MouseUp()
+    Protected Sub Atalhos_Troca_MouseUp() Handles Atalhos_Troca.MouseUp
 
         ' The exchange shortcuts are not opened from an exchange screen itself.
         If Me.Tipo_Tela <> Telas_Movimento.Troca Then

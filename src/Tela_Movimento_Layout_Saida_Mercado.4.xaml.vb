@@ -327,7 +327,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     ''' <summary>
     ''' Mouse presses are consumed before the box handles them.
     ''' </summary>
-    Private Sub TextBox_Sequencia_Preview_MouseDown(sender As Object, e As RoutedEventArgs)
+    Private Sub TextBox_Sequencia_Preview_MouseDown(sender As Object, e As RoutedEventArgs) Handles TextBox_Sequencia.PreviewMouseDown
         e.Handled = True
     End Sub
 

@@ -47,7 +47,7 @@ Partial Public Class FluxoCaixaFuturoScreen
     '------------------------------------------------------------------------------
     ' Eventos
     '------------------------------------------------------------------------------
-    Private Sub Tela_Rel_Fluxo_Caixa_Futuro_Loaded(sender As Object, e As RoutedEventArgs)
+    Private Sub Tela_Rel_Fluxo_Caixa_Futuro_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         Text_Filial.Focus()
     End Sub
 
@@ -77,7 +77,7 @@ Partial Public Class FluxoCaixaFuturoScreen
     ' Keydown
     '------------------------------------------------------------------------------
 
-    Private Sub Tela_Rel_Fluxo_Caixa_Futuro_KeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub Tela_Rel_Fluxo_Caixa_Futuro_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
 
         ' P and Escape stay handled even when nothing runs. Only other keys pass on, through Case
         ' Else.

@@ -8,7 +8,7 @@ Imports S9_Funcoes
 
 Partial Public Class Tela_Rel_Prod_Serv_Catalogo
 
-    Private Async Sub btnImprimir_Click(sender As Object, e As RoutedEventArgs)
+    Private Async Sub btnImprimir_Click(sender As Object, e As RoutedEventArgs) Handles btnImprimir.Click
         ' Focus returns to the print button on any failure, since this screen flags no fields.
         Dim ctrl_Foco As FrameworkElement = Me.btnImprimir
         Dim erro As String = ""
