@@ -2,7 +2,7 @@ Namespace Enumerador
 
     Public Enum Estados
         EMITINDO_RZ
-        Exterior
+        <Enumerador("EX")> Exterior
         EMITINDO_LX
     End Enum
 

@@ -1,8 +1,8 @@
 Namespace Enumerador
 
     Public Enum Tipo_Transporte
-        Proprio
-        Transportadora
+        <Enumerador("P")> Proprio
+        <Enumerador("T")> Transportadora
     End Enum
 
 End Namespace

@@ -1,9 +1,9 @@
 Namespace Enumerador
 
     Public Enum Tipos_Cliente
-        Fornecedor
-        Cliente
-        COMISSIONADO
+        <Enumerador("F")> Fornecedor
+        <Enumerador("C")> Cliente
+        <Enumerador("S")> COMISSIONADO
     End Enum
 
 End Namespace

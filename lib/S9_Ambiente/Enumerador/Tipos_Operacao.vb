@@ -1,17 +1,17 @@
 Namespace Enumerador
 
     Public Enum Tipos_Operacao
-        Saida
-        Entrada
-        Padrao
+        <Enumerador("S", "Saida")> Saida = 0
+        <Enumerador("E", "Entrada")> Entrada = 1
+        Padrao = 2
         inclusao
         Nenhum
         Acabado
         VENDA
         COMPRA
         Nulo
-        Saída
-        Notas_Fiscais
+        <Enumerador("S", "Saida")> Saída = Saida
+        Notas_Fiscais = 10
         Compras
         Vendas
     End Enum

@@ -1,0 +1,40 @@
+Imports JaltaRio_Funcoes
+Imports S9_Ambiente.Enumerador
+Imports Xunit
+
+''' <summary>
+''' The codes S9_Ambiente's enums give through JaltaRio_Funcoes' reader must be the ones the
+''' screens store and compare with.
+''' </summary>
+Public Class Codigos_Enumeradores_Testes
+
+    <Fact>
+    Public Sub Tipo_Do_Produto_Tem_A_Letra_Que_As_Telas_De_Produto_Gravam()
+        Assert.Equal("G", Ex_Enumeradores.Ler_Codigo(Tipos_Prod_Serv.Grade))
+        Assert.Equal("L", Ex_Enumeradores.Ler_Codigo(Tipos_Prod_Serv.Lote))
+        Assert.Equal("S", Ex_Enumeradores.Ler_Codigo(Tipos_Prod_Serv.Serie))
+        Assert.Equal("E", Ex_Enumeradores.Ler_Codigo(Tipos_Prod_Serv.Edicao))
+        Assert.Equal("V", Ex_Enumeradores.Ler_Codigo(Tipos_Prod_Serv.Servico))
+        ' The exchange screen reads the stored letter back and compares with Produto_Lote.
+        Assert.Equal(Tipos_Prod_Serv.Produto_Lote, Ex_Enumeradores.Ler_Item(Of Tipos_Prod_Serv, String)("L", False))
+        Assert.Equal(Tipos_Prod_Serv.Grade_Pai, Ex_Enumeradores.Ler_Item(Of Tipos_Prod_Serv, String)("G", False))
+        Assert.Equal("Servico", Ex_Enumeradores.Ler_Nome(Tipos_Prod_Serv.Servicos))
+    End Sub
+
+    <Fact>
+    Public Sub Cadastro_De_Clientes_E_Fornecedores_Le_Tipo_E_Pessoa_Pela_Letra()
+        Assert.Equal("F", Ex_Enumeradores.Ler_Codigo(Tipos_Cliente.Fornecedor))
+        Assert.Equal("Cliente", Ex_Enumeradores.Ler_Nome(Ex_Enumeradores.Ler_Item(Of Tipos_Cliente, String)("C", False)))
+        Assert.Equal("F", Ex_Enumeradores.Ler_Codigo(Fisica_Juridica_Cliente.Física))
+        Assert.Equal("EX", Ex_Enumeradores.Ler_Codigo(Estados.Exterior))
+    End Sub
+
+    <Fact>
+    Public Sub Operacao_E_Transporte_Pelas_Letras_Gravadas()
+        Assert.Equal(Tipos_Operacao.Saída, Ex_Enumeradores.Ler_Item(Of Tipos_Operacao, String)("S", False))
+        Assert.Equal(Tipos_Operacao.Saida, Ex_Enumeradores.Ler_Item(Of Tipos_Operacao, String)("Saida", True))
+        Assert.Equal("E", Ex_Enumeradores.Ler_Codigo(Tipos_Operacao.Entrada))
+        Assert.Equal("T", Ex_Enumeradores.Ler_Codigo(Tipo_Transporte.Transportadora))
+    End Sub
+
+End Class
