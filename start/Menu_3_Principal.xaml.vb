@@ -38,7 +38,7 @@ Public Class Menu_3_Principal
         Menu_Principal.Cadastros.Items.Add(SubMenu_Cad_Relatorios_CliFor_Cred_Cli)
 
         Entrada(Menu_Principal.Escritorio, "Número de Série", "Licenca_Senha", Function() New Tela_Informar_Numero_Serie(Controlador_Geral(), True))
-        Entrada(Menu_Principal.Escritorio, "Usuários Ativos", "Tela_Usuarios_Ativos", Function() New Tela_Usuarios_Ativos)
+        Entrada(Menu_Principal.Escritorio, "Usuários Ativos", "Tela_Usuarios_Ativos", Function() If(Ambiente.Fiscal.Geral.Executando_Fiscal, New Tela_Usuarios_Ativos_Fiscal, New Tela_Usuarios_Ativos))
     End Sub
 
     Private Shared Function Controlador_Geral() As S9_Classes.Classe_Geral

@@ -24,6 +24,13 @@ Public Class Licenca_Testes
     End Sub
 
     <Fact>
+    Public Sub Liberacao_Da_Filial_E_Recusada()
+        Dim Controlador As New Classe_Liberacao_Por_Filial
+        Assert.Throws(Of S9_Excecao.Excecoes.Gerais.Liberacao_InvalidaException)(
+            Sub() Controlador.Validar_Consistencia(New Liberacao_Filial With {.Codigo_Filial = "1", .Liberacao = "ABCD1234", .Data_Validade = Date.Today.AddDays(30)}))
+    End Sub
+
+    <Fact>
     Public Sub Edicao_Nao_Se_Liga_Sem_Licenca_Confirmada()
         Ambiente.Seguranca.Habilita_Corporate = True
         Ambiente.Seguranca.Habilita_Corporate_Plus = True
