@@ -135,9 +135,9 @@ Public Class JaltaRioTela_Acoplavel
     Public Event Concluiu_Desacoplar(sender As Object, e As RoutedEventArgs)
     Public Event Concluiu_Fechar(sender As Object, e As RoutedEventArgs)
     ''' <summary>The screen became the one the user works in (its window activated, or it was docked/shown).</summary>
-    Public Event Ativou(sender As Object, e As EventArgs)
+    Public Event Ativou(sender As Object, e As ActivationEventArgs)
     ''' <summary>The user left the screen (its window deactivated, or another screen took the work area).</summary>
-    Public Event Desativou(sender As Object, e As EventArgs)
+    Public Event Desativou(sender As Object, e As DeactivationEventArgs)
     ''' <summary>First time the screen is loaded, before Carregar_Tela.</summary>
     Public Event Carregando()
     ''' <summary>First time the screen is loaded: the screen loads its data.</summary>
@@ -353,11 +353,11 @@ Public Class JaltaRioTela_Acoplavel
     End Sub
 
     Friend Sub Notificar_Ativou()
-        RaiseEvent Ativou(Me, EventArgs.Empty)
+        RaiseEvent Ativou(Me, New ActivationEventArgs)
     End Sub
 
     Friend Sub Notificar_Desativou()
-        RaiseEvent Desativou(Me, EventArgs.Empty)
+        RaiseEvent Desativou(Me, New DeactivationEventArgs)
     End Sub
 
 #End Region
