@@ -37,4 +37,16 @@ Public Class Codigos_Enumeradores_Testes
         Assert.Equal("T", Ex_Enumeradores.Ler_Codigo(Tipo_Transporte.Transportadora))
     End Sub
 
+    <Fact>
+    Public Sub Codigos_Fiscais_Sao_Os_Publicados()
+        ' The FCI field of the movement screens shows for the origins with import content.
+        Assert.Equal({3, 5, 8}, {Ex_Enumeradores.Ler_Codigo(Origem_Mercadoria.Mercadoria_Pos_Importacao_CE),
+                                 Ex_Enumeradores.Ler_Codigo(Origem_Mercadoria.Mercadoria_Pos_Importacao_Adicao_de_CE),
+                                 Ex_Enumeradores.Ler_Codigo(Origem_Mercadoria.Mercadoria_Pos_Importacao_PI)})
+        ' The sale screen finds the NFC-e and SAT documents by their fiscal model code.
+        Assert.Equal("65", Ex_Enumeradores.Ler_Codigo(Movimento.Tipos_Modelos_Entrada.NFCe))
+        Assert.Equal("59", Ex_Enumeradores.Ler_Codigo(Movimento.Tipos_Modelos_Entrada.SAT))
+        Assert.Equal("55", Ex_Enumeradores.Ler_Codigo(Movimento.Tipos_Modelos_Entrada.Saida_NFe))
+    End Sub
+
 End Class

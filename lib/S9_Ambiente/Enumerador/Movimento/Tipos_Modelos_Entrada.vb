@@ -1,16 +1,16 @@
 Namespace Enumerador.Movimento
 
     Public Enum Tipos_Modelos_Entrada
-        Nota_Fiscal_Eletronica
-        Saida_NFe
-        Saida_NFCe
-        Nota_Fiscal_Eletronica_Servicos
+        <Enumerador("55")> Nota_Fiscal_Eletronica
+        <Enumerador("55")> Saida_NFe
+        <Enumerador("65")> Saida_NFCe
+        <Enumerador("65")> Nota_Fiscal_Eletronica_Servicos
         Nota_Fiscal
         Nota_Fiscal_0s
         SelfServico
-        SAT
-        NFCe
-        NFe
+        <Enumerador("59")> SAT
+        <Enumerador("65")> NFCe
+        <Enumerador("55")> NFe
     End Enum
 
 End Namespace
