@@ -1,7 +1,7 @@
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
-''' Row of the table Usuarios_Ativos: one open session of the program (system, computer, employee, last access).
+''' Row of the table Usuarios_Ativos: one open session of the program (system, computer, employee, login time).
 ''' The number of rows of a system is what the licence's user limit is checked against.
 ''' </summary>
 Public Class Usuarios_Ativos
@@ -40,14 +40,14 @@ Public Class Usuarios_Ativos
         End Set
     End Property
 
-    Private _Computador As String
+    Private _Micro As String
     ''' <summary>Name of the computer of the session.</summary>
-    Public Property Computador As String
+    Public Property Micro As String
         Get
-            Return _Computador
+            Return _Micro
         End Get
         Set(value As String)
-            SetProperty(_Computador, value)
+            SetProperty(_Micro, value)
         End Set
     End Property
 
@@ -62,14 +62,14 @@ Public Class Usuarios_Ativos
         End Set
     End Property
 
-    Private _Data_Acesso As Date
-    ''' <summary>Last time the session was seen.</summary>
-    Public Property Data_Acesso As Date
+    Private _Data_Login As Date
+    ''' <summary>When the employee logged in.</summary>
+    Public Property Data_Login As Date
         Get
-            Return _Data_Acesso
+            Return _Data_Login
         End Get
         Set(value As Date)
-            SetProperty(_Data_Acesso, value)
+            SetProperty(_Data_Login, value)
         End Set
     End Property
 

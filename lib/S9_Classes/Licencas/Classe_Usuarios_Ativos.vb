@@ -14,9 +14,6 @@ Public Class Classe_Usuarios_Ativos
         Shop9
     End Enum
 
-    ''' <summary>Minutes without access after which a session counts as abandoned.</summary>
-    Private Const Minutos_Sessao_Abandonada As Integer = 30
-
     Public Sub New(Tipo As Tipos_Sistema)
         MyBase.New(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
         Tipo_Sistema = Tipo
@@ -40,21 +37,21 @@ Public Class Classe_Usuarios_Ativos
     Public Overloads Sub Pesquisar(Texto As String, Acrescentar As Boolean)
         Dim Consulta = DirectCast(Monta_Query_Pro(Contexto_Lista), IQueryable(Of Usuarios_Ativos))
         If Not String.IsNullOrWhiteSpace(Texto) Then
-            Consulta = Consulta.Where(Function(U) U.Usuario.Contains(Texto) OrElse U.Computador.Contains(Texto))
+            Consulta = Consulta.Where(Function(U) U.Usuario.Contains(Texto) OrElse U.Micro.Contains(Texto))
         End If
         Executa_Pesquisa(Consulta, 1, False, False, Acrescentar)
     End Sub
 
     ''' <summary>
-    ''' Whether every other session of the system has gone unseen for Minutos_Sessao_Abandonada: then disconnecting
+    ''' Whether every other session of the system was logged in on an earlier day (left open): then disconnecting
     ''' them all needs no password.
     ''' </summary>
     Public Function Verifica_Diferenca_Entre_Data() As Boolean
-        Dim Limite = Date.Now.AddMinutes(-Minutos_Sessao_Abandonada)
+        Dim Limite = Date.Today
         Dim Nome_Sistema = Tipo_Sistema.ToString()
         Dim MAC = Ambiente.Computador_Atual.MAC_Address
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
-            Return Not Contexto.Set(Of Usuarios_Ativos)().Any(Function(U) U.Sistema = Nome_Sistema AndAlso U.MAC <> MAC AndAlso U.Data_Acesso > Limite)
+            Return Not Contexto.Set(Of Usuarios_Ativos)().Any(Function(U) U.Sistema = Nome_Sistema AndAlso U.MAC <> MAC AndAlso U.Data_Login >= Limite)
         End Using
     End Function
 
@@ -76,9 +73,9 @@ Public Class Classe_Usuarios_Ativos
             Linha.Sistema = Nome_Sistema
             Linha.MAC = MAC
         End If
-        Linha.Computador = Environment.MachineName
+        Linha.Micro = Environment.MachineName
         Linha.Usuario = CStr(Ambiente.Usuario_Atual.Instancia.Apelido)
-        Linha.Data_Acesso = Date.Now
+        Linha.Data_Login = Date.Now
         Gravar_Linha()
     End Sub
 
