@@ -654,4 +654,251 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
         End Try
     End Sub
 
+#Region "Buttons whose routines the sale screens share"
+
+    Private Sub B_Desconto_MouseUp() Handles B_Desconto.MouseUp
+        Chamar_Tela_Descontos()
+    End Sub
+
+    ''' <summary>
+    ''' The discount panel needs items and no surcharge; in fiscal mode a sale takes one discount or
+    ''' surcharge only. An effected sale still shows the panel, with new entries disabled.
+    ''' </summary>
+    Public Sub Chamar_Tela_Descontos()
+        Dim Foco = _UC_Movimento_Prod_Serv_Cabecalho.Busca_ProdServ
+        If Controlador_Movimento.Controlador_Itens.Lista_Sem_Excluidos.Count = 0 Then
+            Exibir_Dialogo("Atenção", "Nenhum produto ou serviço foi lançado ainda.", Foco, False, Nothing)
+            Exit Sub
+        End If
+        If Controlador_Movimento.Linha.Acrescimo_Valor_Somado > 0 Then
+            Exibir_Dialogo("Atenção", "Já foi lançado desconto nesta " & Controlador_Movimento.Entrada_Saida_Minusculo & " e não será possível lançar um acréscimo", Foco, False, Nothing)
+            Exit Sub
+        End If
+        If (Controlador_Movimento.Linha.Desconto_Valor_Somado > 0 Or Controlador_Movimento.Linha.Acrescimo_Valor_Somado > 0) And S9_Ambiente.Ambiente.Fiscal.Geral.Executando_Fiscal Then
+            Exibir_Dialogo("Atenção", "Já foi lançado desconto nesta " & Controlador_Movimento.Entrada_Saida_Minusculo & " e não será possível lançar novamente.", Foco, False, Nothing)
+            Exit Sub
+        End If
+
+        _UC_Desconto = Modulo_Movimento_Saida.Instanciar_Tela_Descontos(Me, Controlador_Movimento)
+        Exibir_Tela(_UC_Desconto, Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
+        _UC_Desconto.Grid_Novos.IsEnabled = Not (Controlador_Movimento.Linha.Efetivado_Estoque Or Controlador_Movimento.Linha.Efetivado_Financeiro)
+        Grava_Log_V2(Acao_INTERMEDIARIO.Operacionais, "Abriu Tela de Descontos", True, True)
+    End Sub
+
+    Private Sub B_Despesas_Acessorias_MouseUp() Handles B_Despesas_Acessorias.MouseUp
+        Chamar_Tela_Despesas_Acessorias()
+    End Sub
+
+    Private Sub Chamar_Tela_Despesas_Acessorias()
+        _Tela_Despesas_Acessorias = New Tela_Movimento_Despesas_Acessorias(_UC_Movimento_Prod_Serv_Cabecalho.Busca_ProdServ, Me)
+        Exibir_Tela(_Tela_Despesas_Acessorias, Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
+        Grava_Log_V2(Acao_INTERMEDIARIO.Tela, "Abriu tela de Despesas Acessórias", True, True)
+    End Sub
+
+    ''' <summary>
+    ''' The button only sets the date; saving is not resumed on confirmation.
+    ''' </summary>
+    Private Sub B_Data_Acerto_Emprestimo_MouseUp() Handles Data_Acerto_Emprestimo.MouseUp
+        Exibir_Tela(New Tela_Informar_Data_Acerto_Emprestimo(Me, _UC_Movimento_Prod_Serv_Cabecalho.Busca_ProdServ), Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
+        Grava_Log_V2(Acao_INTERMEDIARIO.Tela, "Abriu Data de Acerto do Empréstimo ", True, True)
+    End Sub
+
+    Private Sub B_Informacoes_Exportacao_MouseUp() Handles Informacoes_Exportacao.MouseUp
+        If Controlador_Movimento.Linha_Nova Then
+            Exibir_Dialogo("Atenção", "Encontre ou grave uma " & Controlador_Movimento.Entrada_Saida_Minusculo & ".", Retorna_Objeto_Foco_Aba_Atual)
+            Exit Sub
+        End If
+        Exibir_Tela(New Tela_Informacoes_Exportacao(Controlador_Movimento), Tela_Raiz, Tela_Em_Si, True)
+        Grava_Log_V2(Acao_INTERMEDIARIO.Movimento, "Abriu Informações de Importação")
+    End Sub
+
+    ''' <summary>
+    ''' NFS-e data belong to a saved sale of services only, with no item removed since it was
+    ''' loaded; the data are linked to the sale by its Ordem.
+    ''' </summary>
+    Private Sub B_Informacao_NFSe_MouseUp() Handles Informacao_NFSe.MouseUp
+        If Controlador_Movimento.Linha_Nova Then
+            Exibir_Dialogo("Atenção", "Encontre ou grave uma " + Controlador_Movimento.Entrada_Saida + ".", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
+            Exit Sub
+        End If
+        If Controlador_Movimento.Controlador_Itens.Qtde_Original_Itens <> Controlador_Movimento.Controlador_Itens.Lista_Sem_Excluidos.Count Then
+            Exibir_Dialogo("Atenção", "Existe produtos/serviços removidos recentemente, grave a " + Controlador_Movimento.Entrada_Saida + " para poder continuar.", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
+            Exit Sub
+        End If
+        Dim Servico As String = Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Tipos_Prod_Serv.Servico)
+        If Controlador_Movimento.Controlador_Itens.Lista_Sem_Excluidos_Tipo.Where(Function(P) P.Linha_Banco_Dados.Tipo <> Servico).Count > 0 Then
+            Exibir_Dialogo("Atenção", "Os dados da NFSe devem ser cadastrados em " + Controlador_Movimento.Entrada_Saida_Minusculo_Plural + " somente com serviços.", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
+            Exit Sub
+        End If
+
+        _Tela_Dados_NFSe = New Tela_Movimento_Dados_NFSe(Controlador_Movimento, _UC_Movimento_Prod_Serv_Cabecalho.Busca_ProdServ)
+        _Tela_Dados_NFSe.Controlador_Movimento.Controlador_Dados_NFSe.Linha.Ordem_Movimento = Controlador_Movimento.Linha.Ordem
+        _Tela_Dados_NFSe.Controlador_Movimento.Controlador_Dados_NFSe.Ordem_Movimento = Controlador_Movimento.Linha.Ordem
+        Exibir_Tela(_Tela_Dados_NFSe, Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
+        Grava_Log_V2(Acao_INTERMEDIARIO.Tela, "Abriu Tela de NFSe", True, True)
+    End Sub
+
+    Private Sub OnCarneCodBarrasMouseUp() Handles Carne_Cod_Barras.MouseUp
+        B_Carne_Com_Codigo_Barras_MouseUp()
+    End Sub
+
+    ''' <summary>
+    ''' Booklets need a saved sale with its financial part effected; the booklet screen opens over
+    ''' the shortcut screen when that is in front.
+    ''' </summary>
+    Public Sub B_Carne_Com_Codigo_Barras_MouseUp()
+        If Controlador_Movimento.Linha_Nova Then
+            Exibir_Dialogo("Atenção", "Encontre ou grave uma " + Controlador_Movimento.Entrada_Saida_Minusculo + ".", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
+        ElseIf Controlador_Movimento.Linha.Efetivado_Financeiro = False Then
+            Exibir_Dialogo("Atenção", "Para usar esta tela precisa efetivar o financeiro.", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
+        ElseIf Permitir_Impressao() Then
+            Dim Raiz_Tela As Grid = Tela_Raiz : Dim Pai_Tela = Tela_Em_Si
+            If Not Tela_Atalho Is Nothing AndAlso Tela_Raiz.Children.Contains(Tela_Atalho) Then Raiz_Tela = Tela_Atalho.Tela_Raiz : Pai_Tela = Tela_Atalho.Tela_Em_Si
+            Dim Tela_Emissao_Carne = New Tela_Emissao_Carne_Codigo_Barras_Saidas(Controlador_Movimento.Linha.Sequencia, Controlador_Movimento.Linha.Ordem_Filial)
+            Exibir_Tela(Tela_Emissao_Carne, Raiz_Tela, Pai_Tela, True, 300, 0, True, Nothing, Nothing, True, Nothing)
+            AddHandler Tela_Emissao_Carne.Controlador.Pesquisa_Concluida, Sub() Grava_Log_V2(Acao_INTERMEDIARIO.Outros, "Imprimiu Carnê com Código de Barras", True, True)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' When the screen's settings say so, printing stops once stock or financial has been reversed.
+    ''' </summary>
+    Protected Overridable Function Permitir_Impressao() As Boolean
+        If Controlador_Movimento.Configuracoes_Movimento.NAO_PERMITE_IMPRIMIR_APOS_DESEFETIVAR _
+            AndAlso (Controlador_Movimento.Linha.Desefetivado_Financeiro OrElse Controlador_Movimento.Linha.Desefetivado_Estoque) Then
+            Exibir_Dialogo("Atenção", "Não é permitido imprimir com " & Controlador_Movimento.Entrada_Saida_Minusculo & " desefetivada.", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
+            Return False
+        End If
+        Return True
+    End Function
+
+#End Region
+
+#Region "Members the sale screens share"
+
+    ''' <summary>
+    ''' Runs after the customer is swapped: the customer's sale text, then the message set for the
+    ''' customer's state. Leaves quietly when there is no customer.
+    ''' </summary>
+    Protected Overridable Sub Exibir_Mensagens_Cli_For()
+        If Controlador_Movimento Is Nothing OrElse Controlador_Movimento.Controlador_Cli_For Is Nothing OrElse Controlador_Movimento.Controlador_Cli_For.Linha Is Nothing Then Exit Sub
+        If Controlador_Movimento.Controlador_Cli_For.Linha.Texto_Venda <> "" Then
+            Dim _Objeto_Foco As Object = Retorna_Objeto_Foco_Aba_Atual()
+            If _UC_Movimento_Inicio IsNot Nothing AndAlso _UC_Movimento_Inicio.IsVisible Then _Objeto_Foco = _UC_Movimento_Inicio.Button_Adicionar_Cli_For
+            Dialogo_Modal.Mostrar("Texto de Exibição", Controlador_Movimento.Controlador_Cli_For.Linha.Texto_Venda, _Objeto_Foco)
+        End If
+        Dim _Mensagem As String = Controlador_Movimento.Pesquisar_Mensagem_Cidade_Estado(Enumerador.Mensagens_Cidade_Estado_Tipo_Exibicao.Clientes_Estado)
+        If Not String.IsNullOrEmpty(_Mensagem) Then Dialogo_Modal.Mostrar("Atenção", _Mensagem, Retorna_Objeto_Foco_Aba_Atual())
+    End Sub
+
+    ''' <summary>
+    ''' Hook for derived screens, empty by default. It runs before the price table changes.
+    ''' </summary>
+    Protected Overridable Sub Validar_Configuracoes_Financeiro_Tabela_Preco()
+    End Sub
+
+    ''' <summary>
+    ''' Opens the customer swap as this screen's other swaps do, once the sale is not effected and
+    ''' the settings and the moment allow it.
+    ''' </summary>
+    Public Overridable Sub Trocar_Cliente() Implements ITela_Movimento.Trocar_Cliente
+        If Controlador_Movimento.Linha.Efetivado_Estoque OrElse Controlador_Movimento.Linha.Efetivado_Financeiro Then
+            Exibir_Dialogo("Atenção", $"Esta {Controlador_Movimento.Entrada_Saida_Minusculo} já foi efetivada e não pode ser alterada.")
+            Exit Sub
+        End If
+        If Not Controlador_Movimento.Configuracoes_Movimento.ALTERAR_CLI_FOR_PADRAO Then
+            Exibir_Dialogo("Atenção", $"Essa tela está configurada para não permitir alteração de {Controlador_Movimento.Titulo_Cli_For}.")
+            Exit Sub
+        End If
+        If Not Validar_Momento_Troca(MovementScreenBase.Tipo_Troca.Cli_For, B_Gravar) Then Exit Sub
+
+        Dim Zen As Grid = Tela_Raiz
+        Dim Zen2 As Grid = Tela_Em_Si
+        _UC_Troca_Cli_For = New UC_Movimento_Troca_Cliente_Saida(Me, False)
+        If _Tela_Atalhos_Troca IsNot Nothing AndAlso Tela_Raiz.Children.Contains(_Tela_Atalhos_Troca) Then
+            Zen = _Tela_Atalhos_Troca.Tela_Raiz
+            Zen2 = _Tela_Atalhos_Troca.Tela_Em_Si
+            _UC_Troca_Cli_For.Container = Zen
+            _UC_Troca_Cli_For.Container_Desabilitar = Zen2
+        End If
+        Exibir_Tela(_UC_Troca_Cli_For, Zen, Zen2)
+    End Sub
+
+    ''' <summary>
+    ''' The sale screens' rules for a swap, first match wins: locked salespeople, a transfer between
+    ''' branches, a price table the customer requires, a table locked once items are in.
+    ''' </summary>
+    Protected Overridable Function Validar_Momento_Troca(Tipo As MovementScreenBase.Tipo_Troca, Retorno_Foco As Control) As Boolean
+        Dim Texto_Troca = Ex_Enumeradores.Ler_Nome(Tipo)
+        If Tipo = MovementScreenBase.Tipo_Troca.Cli_For Then Texto_Troca = Texto_Troca.Replace("[Cli_For]", "Cliente")
+        If Tipo = MovementScreenBase.Tipo_Troca.Vendedor1 AndAlso Controlador_Movimento.Configuracoes_Movimento.ALTERAR_VENDEDOR1_PADRAO = False Then
+            Exibir_Dialogo("Atenção", "Essa tela está configurada para não permitir alteração do Vendedor.", Nothing, False, Nothing)
+            Return False
+        ElseIf Tipo = MovementScreenBase.Tipo_Troca.Vendedor2 AndAlso Controlador_Movimento.Configuracoes_Movimento.ALTERAR_VENDEDOR2_PADRAO = False Then
+            Exibir_Dialogo("Atenção", "Essa tela está configurada para não permitir alteração do Vendedor.", Nothing, False, Nothing)
+            Return False
+        ElseIf Controlador_Movimento.Linha.Tipo_Operacao = Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Saida.VENDA_PRODUTO_FATURAMENTO) _
+            AndAlso Controlador_Movimento.Linha.NMovimento_Transferencias IsNot Nothing Then
+            Exibir_Dialogo("Atenção", "Não é possível trocar " & Texto_Troca & " desta transferência. Favor usar a tela de Transferência entre Filiais.", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
+            Return False
+        ElseIf Tipo = MovementScreenBase.Tipo_Troca.Tabela AndAlso Controlador_Movimento.Controlador_Cli_For.Linha.Ordem_Tabelas_Preco <> 0 Then
+            Exibir_Dialogo("Atenção", "Tabela obrigatória para esse cliente. Não será possível trocar.", Retorno_Foco, False, Nothing)
+            Return False
+        ElseIf Tipo = MovementScreenBase.Tipo_Troca.Tabela AndAlso Controlador_Movimento.Configuracoes_Movimento.ALTERA_TABELA_COM_PRODUTO = False _
+            AndAlso Controlador_Movimento.Controlador_Itens.Lista_Sem_Excluidos.Count > 0 Then
+            Exibir_Dialogo("Atenção", "Essa tela está configurada para não permitir troca de tabela com itens já lançados.", Retorno_Foco, False, Nothing)
+            Return False
+        End If
+        Return True
+    End Function
+
+#End Region
+
+#Region "Totals in other price tables and currencies"
+
+    Private Sub B_Total_Outras_Tabelas_MouseUp() Handles B_Total_Outras_Tabelas.MouseUp
+        If Not Tela_Em_Si.IsEnabled Then Exit Sub
+        If Not Controlador_Movimento.Configuracoes_Movimento.ALTERA_TABELA_COM_PRODUTO Then
+            Exibir_Dialogo("Atenção", "Essa tela está configurada para não permitir troca de tabela com itens já lançados.", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
+            Exit Sub
+        End If
+        If Not Tem_Itens_Para_Ver_Precos() Then Exit Sub
+        Exibir_Tela(New UC_Movimento_Ver_Preco_Outra_Tabela(Me), Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
+        Grava_Log_V2(Acao_INTERMEDIARIO.Edicao_NaoEncontrado, "Abriu a tela de Ver Preço em Outras Tabelas", True, True)
+    End Sub
+
+    ''' <summary>
+    ''' A Corporate edition feature; the items must all share one currency.
+    ''' </summary>
+    Private Sub B_Total_Outras_Moedas_MouseUp() Handles B_Total_Outras_Moedas.MouseUp
+        If Not Ambiente.Seguranca.Habilita_Corporate Then
+            Exibir_Dialogo("Atenção", Ambiente.Sistema.Mensagem_Padrao_Para_Corporate, Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
+            Exit Sub
+        End If
+        If Not Tela_Em_Si.IsEnabled OrElse Not Tem_Itens_Para_Ver_Precos() Then Exit Sub
+        Dim Itens_Outras_Moedas = From it As Movimento_Item_Saida In Controlador_Movimento.Controlador_Itens.Lista_Sem_Excluidos
+                                  Join ps In Controlador_Movimento.Contexto_Lista.Set(Of Prod_Serv)() On it.Ordem_Prod_Serv Equals ps.Ordem
+                                  Select ps.Ordem_Moeda
+        If Itens_Outras_Moedas.Distinct.Count > 1 Then
+            Exibir_Dialogo("Atenção", "Esta venda possui itens com moedas diferentes. Será possível visualizar o total em outras moedas somente em vendas que possuem itens com a mesma moeda.", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
+            Exit Sub
+        End If
+        Exibir_Tela(New UC_Movimento_Ver_Preco_Outra_Moeda(Me), Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
+        Grava_Log_V2(Acao_INTERMEDIARIO.Edicao_NaoEncontrado, "Abriu a tela de Ver Preço em Outras Moedas", True, True)
+    End Sub
+
+    ''' <summary>
+    ''' Only a loaded sale (being edited or deleted) with items has prices to show.
+    ''' </summary>
+    Private Function Tem_Itens_Para_Ver_Precos() As Boolean
+        If (Controlador_Movimento.Situacao_Linha <> JaltaRio_Classe_Dados.Situacao_Linha.Editando And Controlador_Movimento.Situacao_Linha <> JaltaRio_Classe_Dados.Situacao_Linha.Excluindo) _
+            OrElse Controlador_Movimento.Controlador_Itens.Lista.Count <= 0 Then
+            Exibir_Dialogo("Atenção", "Nenhum produto ou serviço foi lançado ainda.", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
+            Return False
+        End If
+        Return True
+    End Function
+
+#End Region
+
 End Class

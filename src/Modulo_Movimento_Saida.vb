@@ -1,0 +1,126 @@
+Imports S9_Ambiente.Enumerador
+Imports S9_Ambiente
+Imports S9_Classes
+Imports S9_Classe_Dados
+Imports JaltaRio_Funcoes
+
+''' <summary>
+''' Routines the sale screens share although they have no common base: Tela_Movimento_Saida (a
+''' MovementScreenBase) and Tela_Movimento_Layout_Saida_Mercado. Each takes the screen's parts it needs.
+''' </summary>
+Public Module Modulo_Movimento_Saida
+
+    ''' <summary>
+    ''' Builds the discount panel with separate product and service caps, each starting at 100 and
+    ''' only ever lowered. A strict "&lt;" keeps the earlier source as the reported origin on ties.
+    ''' </summary>
+    Public Function Instanciar_Tela_Descontos(Tela_Pai As ITela_Movimento, Controlador_Movimento As Classe_Movimento) As UC_Movimento_Descontos_Acrescimos
+        Dim _Usuario_Bloqueio_Desconto_Produto As String = ""
+        Dim _Usuario_Bloqueio_Desconto_Servico As String = ""
+        Dim _Usuario_Bloqueio_Desconto As String = ""
+
+        Dim _Limite_Desconto As Decimal = 100
+        Dim _Limite_Desconto_Serv As Decimal = 100
+        Dim _Limite_Desconto_Final As Decimal = 100
+
+        Dim _Limite_Desconto_Prod As Decimal = 100
+        Dim _Limite_Desconto_Serv_2 As Decimal = 100
+
+        Dim _Origem_Bloqueio = ""
+        Dim _Origem_Bloqueio_Serv = ""
+
+        ' Only items flagged Limita_Desconto take part. Service items lower the service cap and
+        ' every other type lowers the product cap. The name of the item with the lowest maximum
+        ' becomes the origin text.
+        For Each _Item As Movimento_Item_Saida In Controlador_Movimento.Controlador_Itens.Lista_Sem_Excluidos
+
+            If _Item.Linha_Banco_Dados.Limita_Desconto Then
+                If _Item.Linha_Banco_Dados.Tipo = Ler_Codigo(Tipos_Prod_Serv.Servico) Then
+                    If _Item.Linha_Banco_Dados.Desconto_Maximo < _Limite_Desconto_Serv_2 Then
+                        _Limite_Desconto_Serv_2 = _Item.Linha_Banco_Dados.Desconto_Maximo
+                        _Origem_Bloqueio_Serv = "Serviço '" & _Item.Linha_Banco_Dados.Nome & "'"
+                    End If
+                Else
+                    If _Item.Linha_Banco_Dados.Desconto_Maximo < _Limite_Desconto_Prod Then
+                        _Limite_Desconto_Prod = _Item.Linha_Banco_Dados.Desconto_Maximo
+                        _Origem_Bloqueio = "Produto '" & _Item.Linha_Banco_Dados.Nome & "'"
+                    End If
+                End If
+            End If
+
+        Next
+
+        If _Limite_Desconto_Prod < _Limite_Desconto Then
+            _Limite_Desconto = _Limite_Desconto_Prod
+            _Usuario_Bloqueio_Desconto_Produto = _Origem_Bloqueio
+        End If
+
+        If _Limite_Desconto_Serv_2 < _Limite_Desconto_Serv Then
+            _Limite_Desconto_Serv = _Limite_Desconto_Serv_2
+            _Usuario_Bloqueio_Desconto_Servico = _Origem_Bloqueio_Serv
+        End If
+
+        ' "O" applies the screen operator's limits and "V" the first seller's. Any other value
+        ' skips both.
+        If Controlador_Movimento.Configuracoes_Movimento.CONSIDERAR_LIMITE_DESCONTO = "O" Then
+            If Usuario_Atual.Instancia.Desconto_Maximo < _Limite_Desconto Then
+                _Limite_Desconto = Usuario_Atual.Instancia.Desconto_Maximo
+                _Usuario_Bloqueio_Desconto_Produto = "Cadastro de Funcionários (Operador da Tela)"
+            End If
+
+            If Usuario_Atual.Instancia.Desconto_Maximo_Serv < _Limite_Desconto_Serv Then
+                _Limite_Desconto_Serv = Usuario_Atual.Instancia.Desconto_Maximo_Serv
+                _Usuario_Bloqueio_Desconto_Servico = "Cadastro de Funcionários (Operador da Tela)"
+            End If
+        ElseIf Controlador_Movimento.Configuracoes_Movimento.CONSIDERAR_LIMITE_DESCONTO = "V" Then
+            If Controlador_Movimento.Controlador_Vendedor_1.Linha.Desconto_Maximo < _Limite_Desconto Then
+                _Limite_Desconto = Controlador_Movimento.Controlador_Vendedor_1.Linha.Desconto_Maximo
+                _Usuario_Bloqueio_Desconto_Produto = "Cadastro de Funcionários (Vendedor)"
+            End If
+
+            If Controlador_Movimento.Controlador_Vendedor_1.Linha.Desconto_Maximo_Serv < _Limite_Desconto_Serv Then
+                _Limite_Desconto_Serv = Controlador_Movimento.Controlador_Vendedor_1.Linha.Desconto_Maximo_Serv
+                _Usuario_Bloqueio_Desconto_Servico = "Cadastro de Funcionários (Vendedor)"
+            End If
+        End If
+
+        ' The price table is consulted only when the sale has one (order not 0) and Acha1 finds
+        ' it.
+        If Controlador_Movimento.Linha.Ordem_Tabela_Preco <> 0 Then
+            Dim _Classe_Tabela_Preco As New S9_Classes.Classe_Tabelas_Preco
+            If _Classe_Tabela_Preco.Acha1(Controlador_Movimento.Linha.Ordem_Tabela_Preco) Then
+                If _Classe_Tabela_Preco.Linha.Desconto_Maximo < _Limite_Desconto Then
+                    _Limite_Desconto = _Classe_Tabela_Preco.Linha.Desconto_Maximo
+                    _Usuario_Bloqueio_Desconto_Produto = "Configuração da Tabela de Preços"
+                End If
+
+                If _Classe_Tabela_Preco.Linha.Desconto_Maximo_Serv < _Limite_Desconto_Serv Then
+                    _Limite_Desconto_Serv = _Classe_Tabela_Preco.Linha.Desconto_Maximo_Serv
+                    _Usuario_Bloqueio_Desconto_Servico = "Configuração da Tabela de Preços"
+                End If
+            End If
+        End If
+
+        ' The overall cap is the smaller of the two, and on a tie the service origin is reported.
+        ' Example: a product item allows 20, the operator 15, the table 10, and services keep 100.
+        ' The product cap becomes 10 with the table as origin, and the final cap is also 10.
+        If _Limite_Desconto < _Limite_Desconto_Serv Then
+            _Limite_Desconto_Final = _Limite_Desconto
+            _Usuario_Bloqueio_Desconto = _Usuario_Bloqueio_Desconto_Produto
+        Else
+            _Limite_Desconto_Final = _Limite_Desconto_Serv
+            _Usuario_Bloqueio_Desconto = _Usuario_Bloqueio_Desconto_Servico
+        End If
+
+        Return New UC_Movimento_Descontos_Acrescimos(Tela_Pai,
+                                                     UC_Movimento_Descontos_Acrescimos.Tipo_Tela.Desconto,
+                                                     Controlador_Movimento.Linha,
+                                                     _Limite_Desconto,
+                                                     _Limite_Desconto_Serv,
+                                                     _Limite_Desconto_Final,
+                                                     _Usuario_Bloqueio_Desconto_Produto,
+                                                     _Usuario_Bloqueio_Desconto_Servico,
+                                                     _Usuario_Bloqueio_Desconto)
+    End Function
+
+End Module
