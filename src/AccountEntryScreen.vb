@@ -20,12 +20,6 @@ Partial Public Class AccountEntryScreen
 
 #End Region
 
-#Region "   MEMBROS DE CONEXAO XAML"
-
-    Friend WithEvents Tela_Raiz As System.Windows.Controls.Grid
-    Friend WithEvents Tela_Em_Si As System.Windows.Controls.Grid
-#End Region
-
 #Region "   EVENTOS DO MENU "
 
     ''' <summary>

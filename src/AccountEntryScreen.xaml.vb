@@ -43,35 +43,6 @@ Partial Public Class AccountEntryScreen
 #End Region
     '#####################################################################################################################
 
-    Friend WithEvents Tela_Contas_Pagar_Receber_Lancamento As S9_Telas.AccountEntryScreen
-    Friend WithEvents Botoes_Controle_Tela As JaltaRioControls.JaltaRioCabecalho
-    Friend WithEvents Sombra_Icone_Tipo_Conta As System.Windows.Controls.ContentControl
-    Friend WithEvents Cab_Nome As System.Windows.Controls.TextBlock
-    Friend WithEvents Popup_Lancado_Por As System.Windows.Controls.ContentControl
-    Friend WithEvents Conteudo_Popup_Lancado_Por As System.Windows.Controls.Grid
-    Friend WithEvents Texto_Pequeno_Compra As System.Windows.Controls.StackPanel
-    Friend WithEvents Texto_Expandido_Compra As System.Windows.Controls.Grid
-    Friend WithEvents Grid_Raiz_Conteudo As System.Windows.Controls.Grid
-    Friend WithEvents Grid_Abas_Novo As System.Windows.Controls.Grid
-    Friend WithEvents Aba_Sit_Expandida_Prevista As System.Windows.Controls.ContentControl
-    Friend WithEvents Aba_Sit_Expandida_Em_Aberto As System.Windows.Controls.ContentControl
-    Friend WithEvents Aba_Sit_Expandida_Vencido As System.Windows.Controls.ContentControl
-    Friend WithEvents Aba_Sit_Expandida_Recebido_Em_Dia As System.Windows.Controls.ContentControl
-    Friend WithEvents Aba_Sit_Expandida_Recebido_Com_Atraso As System.Windows.Controls.ContentControl
-    Friend WithEvents Aba_Sit_Expandida_Pago_Em_Dia As System.Windows.Controls.ContentControl
-    Friend WithEvents Aba_Sit_Expandida_Pago_Com_Atraso As System.Windows.Controls.ContentControl
-    Friend WithEvents Aba_Sit_Expandida_Cancelado As System.Windows.Controls.ContentControl
-    Friend WithEvents Aba_Sit_Expandida_Devolvido As System.Windows.Controls.ContentControl
-    Friend WithEvents Menu_Cancelar_Conta As JaltaRioControls.JaltaRioMenuItem
-    Friend WithEvents Menu_Contagem_Conta As JaltaRioControls.JaltaRioMenuItem
-    Friend WithEvents Menu_Contas_Previstas As JaltaRioControls.JaltaRioMenuItem
-    Friend WithEvents Icone_Datas As System.Windows.Controls.ContentControl
-    Friend WithEvents Grid_Icone_Datas As System.Windows.Controls.Grid
-    Friend WithEvents Texto_Pequeno_Datas As System.Windows.Controls.StackPanel
-    Friend WithEvents Texto_Expandido_Datas As System.Windows.Controls.Grid
-    Friend WithEvents Grid_Cancelado As System.Windows.Controls.Grid
-    Friend WithEvents PostIT_Cancelado As System.Windows.Controls.ContentControl
-    Friend WithEvents Reativar_Conta As System.Windows.Controls.TextBlock
 
     ''' <summary>
     ''' This is a dependency property so Controlador_Busca can be bound and styled from XAML. Its
