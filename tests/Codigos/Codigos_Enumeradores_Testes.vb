@@ -35,6 +35,11 @@ Public Class Codigos_Enumeradores_Testes
         Assert.Equal(Tipos_Operacao.Saida, Ex_Enumeradores.Ler_Item(Of Tipos_Operacao, String)("Saida", True))
         Assert.Equal("E", Ex_Enumeradores.Ler_Codigo(Tipos_Operacao.Entrada))
         Assert.Equal("T", Ex_Enumeradores.Ler_Codigo(Tipo_Transporte.Transportadora))
+        ' The operation types: NFC-e only with "VND", the branch transfer looks up "TRS" operations,
+        ' a customer return ("DEV") asks for the seller.
+        Assert.Equal("VND", Ex_Enumeradores.Ler_Codigo(Operacao_Saida.Venda))
+        Assert.Equal("TRS", Ex_Enumeradores.Ler_Codigo(Operacao_Saida.Transferencia))
+        Assert.Equal("DEV", Ex_Enumeradores.Ler_Codigo(Operacao_Entrada.Devolucao_de_Mercadoria_de_Cliente))
     End Sub
 
     <Fact>

@@ -1,7 +1,7 @@
 Namespace Enumerador
 
     Public Enum Operacao_Entrada
-        Devolucao_de_Mercadoria_de_Cliente
+        <Enumerador("DEV")> Devolucao_de_Mercadoria_de_Cliente
         Pedido_de_Compra
         Consignado
         Devolucao_de_Cheques

@@ -1,7 +1,9 @@
 Namespace Enumerador
 
+    ' Codes: the operation types the screens compare Operacoes.Tipo with ("VND" sale, "TRS" branch
+    ' transfer, "DEV" return).
     Public Enum Operacao_Saida
-        Venda
+        <Enumerador("VND")> Venda
         DAV_OS
         Pre_Venda
         Dav
@@ -21,7 +23,7 @@ Namespace Enumerador
         Consignado
         RESERVADO
         Reserva
-        Transferencia
+        <Enumerador("TRS")> Transferencia
         Consignado_Aberto
         Consignado_Fechado
         Ativo_Imobilizado
@@ -70,7 +72,7 @@ Namespace Enumerador
         SAT
         Devolucao_Venda_ECF
         Devolucao_Cliente_ECF
-        Devolucao
+        <Enumerador("DEV")> Devolucao
         Receber
         Vendas
         Clicou_Lupa
