@@ -37,6 +37,10 @@ Public Class Menu_3_Principal
         Menu_Principal.Cadastros.Items.Add(SubMenu_Cad_ProdServ)
         Menu_Principal.Cadastros.Items.Add(SubMenu_Cad_Relatorios_CliFor_Cred_Cli)
 
+        Dim Item_Informacoes As New JaltaRioMenu_Principal_Item With {.Header = "Informações"}
+        AddHandler Item_Informacoes.Click, Sub() Menu_Principal.Exibindo_Informacoes = True
+        Menu_Principal.Escritorio.Items.Add(Item_Informacoes)
+
         Entrada(Menu_Principal.Escritorio, "Número de Série", "Licenca_Senha", Function() New Tela_Informar_Numero_Serie(Controlador_Geral(), True))
         Entrada(Menu_Principal.Escritorio, "Usuários Ativos", "Tela_Usuarios_Ativos", Function() If(Ambiente.Fiscal.Geral.Executando_Fiscal, New Tela_Usuarios_Ativos_Fiscal, New Tela_Usuarios_Ativos))
     End Sub
