@@ -901,4 +901,95 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
 #End Region
 
+#Region "Operation swap, NFC-e consult and DANFE printing as the sale screens do them"
+
+    ''' <summary>
+    ''' The connection is checked first. The operation cannot change once the sale is effected,
+    ''' when the settings forbid it, or when the customer's default operation is required.
+    ''' </summary>
+    Public Sub Button_Troca_Operacao_Click()
+        Verifica_Conexao_Base_Dados()
+
+        If Controlador_Movimento.Linha.Efetivado_Estoque OrElse Controlador_Movimento.Linha.Efetivado_Financeiro Then
+            Exibir_Dialogo("Atenção", "Esta " & Controlador_Movimento.Entrada_Saida_Minusculo & " já foi efetivada e não pode ter a operação alterada.")
+            Exit Sub
+        End If
+        If Not Controlador_Movimento.Configuracoes_Movimento.ALTERAR_OPERACAO_PADRAO Then
+            Exibir_Dialogo("Atenção", "Essa tela está configurada para não permitir alteração de operação.")
+            Exit Sub
+        End If
+        If Controlador_Movimento.Configuracoes_Movimento.EXIGE_OPERACAO_PADRAO_CLIENTE AndAlso Controlador_Movimento.Controlador_Cli_For.Linha.Ordem_Operacao_Padrao_Saida <> 0 Then
+            Exibir_Dialogo("Atenção", "Essa tela está configurada para exigir operação padrão do cliente, não podendo ser alterada.")
+            Exit Sub
+        End If
+        If Not Validar_Momento_Troca(MovementScreenBase.Tipo_Troca.Operacao, Button_Troca_Operacao) Then Exit Sub
+
+        ' The swap panel answers through OnTrocaOperacaoConcluida; with the shortcut screen open it
+        ' is shown over that screen.
+        _UC_Troca_Operacao = New UC_Movimento_Troca_Operacao_Saida(Me)
+        Dim Container_Desabilitar As Grid = Tela_Em_Si
+        If Tela_Atalho_Troca_Aberta Then
+            Container_Desabilitar = _Tela_Atalhos_Troca.Tela_Em_Si
+            _UC_Troca_Operacao.Container = Tela_Raiz
+            _UC_Troca_Operacao.Container_Desabilitar = Container_Desabilitar
+        End If
+        Exibir_Tela(_UC_Troca_Operacao, Tela_Raiz, Container_Desabilitar)
+    End Sub
+
+    Private Sub B_NFCe_Consultar_MouseUp() Handles B_NFCe_Consultar.MouseUp
+        If Controlador_Movimento.Linha_Nova Then
+            Exibir_Dialogo("Atenção", "Encontre ou grave uma " + Controlador_Movimento.Entrada_Saida + ".", Retorna_Objeto_Foco_Aba_Atual)
+            Exit Sub
+        End If
+        ' Blocked in offline contingency, whether or not the database is offline.
+        If Ambiente.Filial_Atual.Instancia.NFCe_Tipo_Emissao = Enumerador.Movimento.NFe.NFe_Tipo_Emissao.Contingencia_OffLine Then
+            Exibir_Dialogo("Atenção", "Não é possível consultar uma NFC-e em Contigência Offline.", Retorna_Objeto_Foco_Aba_Atual)
+            Exit Sub
+        End If
+        Try
+            Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
+            If Not Controlador_Movimento.Controlador_Documentos_Fiscais.Tem_Documento("65") Then
+                Exibir_Dialogo("Atenção", "NFCe não emitida.")
+                Exit Sub
+            End If
+            Dim Tela_Consult_NFe As New Tela_Consult_NFe(Tela_Raiz, Tela_Em_Si, Enumerador.Movimento.Identificacao_Documento.NFCe)
+            Tela_Consult_NFe.Titulo.Text = "Consultar NFC-e"
+            Tela_Consult_NFe.Controlador = Controlador_Movimento.Controlador_Movimento_NFe
+            Exibir_Tela(Tela_Consult_NFe, Tela_Raiz, Tela_Em_Si, True, 300, 0, True,
+                        Sub() Controlador_Movimento.Controlador_Movimento_NFe.Consultar_Recibo_Autorizacao(Enumerador.Movimento.Identificacao_Documento.NFSe))
+            Grava_Log_V2(Acao_INTERMEDIARIO.IMPRESSAO_VISUALIZACAO, "Consultou NFCe")
+        Catch ex As Exception
+            Exibir_Dialogo("Atenção", ex.Message)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Prints the NFC-e DANFE when the NF-e controller asks for it; the controller's message tells
+    ''' whether it was printed.
+    ''' </summary>
+    Private Sub Controlador_Movimento_NFe_Processar_Impressao_Danfe()
+        Try
+            Dim classe_danfe As S9_Classes.IClasse_Danfe = New S9_Classes.Classe_Danfe()
+            classe_danfe.Abrir_Danfe(Controlador_Movimento.Controlador_Movimento_NFe, Enumerador.Movimento.Identificacao_Documento.NFCe, {Controlador_Movimento.Linha.Ordem}, True)
+            Controlador_Movimento.Controlador_Movimento_NFe.Mensagem = "Danfe Impresso."
+            Grava_Log_V2(Acao_INTERMEDIARIO.IMPRESSAO, "Imprimiu DANFE NFCe ")
+        Catch ex As Exception
+            Controlador_Movimento.Controlador_Movimento_NFe.Mensagem = "Danfe não Impresso."
+            Dialogo_Modal.Mostrar("Atenção", ex.Message, Retorna_Objeto_Foco_Aba_Atual)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Runs the screen's Ocultar_Aba_Efetivacao storyboard on the given effect tab.
+    ''' </summary>
+    Private Sub Ocultar_Aba_Efetivacao(Alvo As FrameworkElement)
+        Dim storyBoard As Animation.Storyboard = FindResource("Ocultar_Aba_Efetivacao")
+        For Each Timeline As Animation.Timeline In storyBoard.Children
+            Animation.Storyboard.SetTarget(Timeline, Alvo)
+        Next
+        storyBoard.Begin()
+    End Sub
+
+#End Region
+
 End Class
