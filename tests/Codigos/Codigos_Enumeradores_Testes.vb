@@ -52,6 +52,13 @@ Public Class Codigos_Enumeradores_Testes
         Assert.Equal("65", Ex_Enumeradores.Ler_Codigo(Movimento.Tipos_Modelos_Entrada.NFCe))
         Assert.Equal("59", Ex_Enumeradores.Ler_Codigo(Movimento.Tipos_Modelos_Entrada.SAT))
         Assert.Equal("55", Ex_Enumeradores.Ler_Codigo(Movimento.Tipos_Modelos_Entrada.Saida_NFe))
+        ' The recipient NF-e query marks a cancelled note with situation 3.
+        Assert.Equal(3, Ex_Enumeradores.Ler_Codigo(Movimento.NFe.Situacao_NFe_Consulta.Cancelada))
+        ' The SAT network screen clears the Wi-Fi fields for an Ethernet interface, DHCP clears the
+        ' fixed address.
+        Assert.Equal("ETHE", Ex_Enumeradores.Ler_Codigo(SAT.Tipo_Rede_Sat.Ethernet))
+        Assert.Equal("NONE", Ex_Enumeradores.Ler_Codigo(SAT.Tipo_Seguranca_Rede_Sem_Fio_Sat.Nenhuma))
+        Assert.Equal("DHCP", Ex_Enumeradores.Ler_Codigo(SAT.Tipo_Lan_Sat.DHCP))
     End Sub
 
 End Class

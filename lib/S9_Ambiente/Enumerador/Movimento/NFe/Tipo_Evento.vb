@@ -1,11 +1,12 @@
 Namespace Enumerador.Movimento.NFe
 
+    ' The published NF-e event type codes.
     Public Enum Tipo_Evento
-        Cancelamento
-        Correcao
-        Emissao_Carta
-        Manifestacao_Ciencia_da_Operacao
-        Ciencia_da_Operação
+        Cancelamento = 110111
+        Correcao = 110110
+        Emissao_Carta = 110110
+        Manifestacao_Ciencia_da_Operacao = 210210
+        Ciencia_da_Operação = 210210
     End Enum
 
 End Namespace
