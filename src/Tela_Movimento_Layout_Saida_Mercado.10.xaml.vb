@@ -992,4 +992,87 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
 #End Region
 
+#Region "E-mail, booklet and dispatch sheet as the sale screens do them"
+
+    ''' <summary>
+    ''' The e-mail, booklet and dispatch screens open over the shortcut screen while it is in front.
+    ''' </summary>
+    Private Function Containers_Atalho() As Grid()
+        If Tela_Atalho IsNot Nothing AndAlso Tela_Raiz.Children.Contains(Tela_Atalho) Then Return {Tela_Atalho.Tela_Raiz, Tela_Atalho.Tela_Em_Si}
+        Return {Tela_Raiz, Tela_Em_Si}
+    End Function
+
+    Public Sub B_Email_MouseUp()
+        If Controlador_Movimento.Linha_Nova Then
+            Exibir_Dialogo("Atenção", "Encontre ou grave uma " & Controlador_Movimento.Entrada_Saida_Minusculo & ".", Retorna_Objeto_Foco_Aba_Atual(), False, Nothing)
+            Exit Sub
+        End If
+        Dim Containers = Containers_Atalho()
+        Exibir_Tela(New UC_Movimento_Enviar_Email_Varios_Contatos(Me), Containers(0), Containers(1), True, 300, 0, True, Nothing, Nothing, True, Nothing)
+        Grava_Log_V2(Acao_INTERMEDIARIO.Operacionais, "Abriu Tela de Enviar Email", True, True)
+    End Sub
+
+    Public Sub B_Ticket_PDF_Email_MouseUp()
+        If Controlador_Movimento.Linha_Nova Then
+            Exibir_Dialogo("Atenção", "Encontre ou grave uma " & Controlador_Movimento.Entrada_Saida_Minusculo & ".", Retorna_Objeto_Foco_Aba_Atual(), False, Nothing)
+            Exit Sub
+        End If
+        Dim Containers = Containers_Atalho()
+        Exibir_Tela(New UC_Movimento_Enviar_Email_Ticket_PDF(Me), Containers(0), Containers(1), True, 300, 0, True, Nothing, Nothing, True, Nothing)
+        Grava_Log_V2(Acao_INTERMEDIARIO.Operacionais, "Abriu Tela de Enviar Ticket Email", True, True)
+    End Sub
+
+    ''' <summary>
+    ''' Custom booklets need a saved sale with its financial part effected, printing allowed and
+    ''' prints left; the observations panel comes first, and its Confirmou leads to the layout.
+    ''' </summary>
+    Public Sub B_Carne_Customizado_MouseUp()
+        Dim Containers = Containers_Atalho()
+        Dim Elemento_Para_Ocultar As FrameworkElement = _UC_Movimento_Prod_Serv_Cabecalho.Busca_ProdServ
+        If Containers(0) IsNot Tela_Raiz Then Elemento_Para_Ocultar = Tela_Atalho.B_Carne
+
+        Dim Mensagem As String = Nothing
+        If Controlador_Movimento.Linha_Nova Then
+            Mensagem = "Encontre ou grave uma " & Controlador_Movimento.Entrada_Saida_Minusculo & "."
+        ElseIf Not Controlador_Movimento.Linha.Efetivado_Financeiro Then
+            Mensagem = "Você deve primeiro efetivar o financeiro."
+        ElseIf Not Permitir_Impressao() Then
+            Exit Sub
+        Else
+            Try
+                Classe_Financeiro_Contas_Manutencao_v2.Verificar_Quantidade_Impressoes_Boleto_Carne_Permitidas()
+            Catch ex As Exception
+                Mensagem = ex.Message
+            End Try
+        End If
+        If Mensagem IsNot Nothing Then
+            Dialogo.Exibir(Containers(0), Containers(1), "Atenção", Mensagem, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, Elemento_Para_Ocultar, Nothing, "", TextAlignment.Center, False, True, False)
+            Exit Sub
+        End If
+
+        ' Assigning the WithEvents field moves the Confirmou handler to the new panel.
+        _UC_Observacoes_Carne = New ObservacoesCarneControl()
+        Exibir_Tela(_UC_Observacoes_Carne, Containers(0), Containers(1))
+    End Sub
+
+    Public Sub B_Folha_Despacho_MouseUP()
+        If Controlador_Movimento.Linha_Nova Then
+            Exibir_Dialogo("Atenção", "Encontre ou grave uma " & Controlador_Movimento.Entrada_Saida_Minusculo & ".", Retorna_Objeto_Foco_Aba_Atual(), False, Nothing)
+            Exit Sub
+        End If
+        If Not Permitir_Impressao() Then Exit Sub
+
+        Dim Containers = Containers_Atalho()
+        Dim Tela_de_Despacho As New Tela_Folha_Despacho(Controlador_Movimento.Controlador_Cli_For.Linha)
+        ' The dispatch printer (Argox) settings of the sale screen; the temperature is an integer there.
+        Tela_de_Despacho.Controlador.Temperatura_Argox = Convert.ToInt32(Controlador_Movimento.Configuracoes_Movimento.TEMPERATURA_DESPACHO_ARGOX)
+        Tela_de_Despacho.Controlador.Margem_Esquerda = Controlador_Movimento.Configuracoes_Movimento.DESPACHO_ARGOX_MARGEM_ESQUERDA
+        Tela_de_Despacho.Controlador.Margem_Superior = Controlador_Movimento.Configuracoes_Movimento.DESPACHO_ARGOX_MARGEM_SUPERIOR
+        Tela_de_Despacho.Tela_Pai = Me
+        Exibir_Tela(Tela_de_Despacho, Containers(0), Containers(1))
+        Grava_Log_V2(Acao_INTERMEDIARIO.Abriu_Tela_do_modulo, "Abriu Tela de Folha de Despacho", True, True)
+    End Sub
+
+#End Region
+
 End Class
