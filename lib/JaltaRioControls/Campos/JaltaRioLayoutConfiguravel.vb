@@ -256,6 +256,35 @@ Public Class JaltaRioLayoutConfiguravel
         Return New DataObject(GetType(JaltaRioLayoutConfiguravelItem), Item)
     End Function
 
+    ''' <summary>Um quadro para arrastar ao layout; Corner_Radius arredonda os cantos (0 é o retângulo simples).</summary>
+    Public Shared Function Prepara_Retangulo(Optional Corner_Radius As Double = 0) As DataObject
+        Return Prepara_Borda(New JaltaRioLayoutConfiguravelItem_Borda With {.Corner_Radius_Borda = Corner_Radius})
+    End Function
+
+    ''' <summary>A borda que se repete a cada registro, para arrastar ao layout.</summary>
+    Public Shared Function Prepara_Borda_Repeticao() As DataObject
+        Return Prepara_Borda(New JaltaRioLayoutConfiguravelItem_Borda_Repeticao)
+    End Function
+
+    ''' <summary>A borda dos totais, para arrastar ao layout.</summary>
+    Public Shared Function Prepara_Borda_Totalizadora() As DataObject
+        Return Prepara_Borda(New JaltaRioLayoutConfiguravelItem_Borda_Totalizadora)
+    End Function
+
+    Private Shared Function Prepara_Borda(Item As JaltaRioLayoutConfiguravelItem_Borda) As DataObject
+        Item.Largura = 20
+        Item.Altura = 3
+        Return New DataObject(GetType(JaltaRioLayoutConfiguravelItem), Item)
+    End Function
+
+    ''' <summary>A imagem do arquivo Caminho (guardada em Base64, como o layout a grava), para arrastar ao layout.</summary>
+    Public Shared Function Prepara_Imagem(Caminho As String) As DataObject
+        Dim Base64 As String = ""
+        If Not String.IsNullOrEmpty(Caminho) AndAlso IO.File.Exists(Caminho) Then Base64 = Convert.ToBase64String(IO.File.ReadAllBytes(Caminho))
+        Dim Item As New JaltaRioLayoutConfiguravelItem_Imagem(Base64) With {.Largura = 10, .Altura = 5}
+        Return New DataObject(GetType(JaltaRioLayoutConfiguravelItem), Item)
+    End Function
+
     Private Function Celula_Em(Ponto As Point) As Point
         Return New Point(Math.Max(0, Math.Min(Colunas - 1, Math.Floor(Ponto.X / Celula.Width))), Math.Max(0, Math.Min(Linhas - 1, Math.Floor(Ponto.Y / Celula.Height))))
     End Function

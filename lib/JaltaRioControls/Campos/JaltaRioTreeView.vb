@@ -16,4 +16,9 @@ Public Class JaltaRioTreeView
 
     #End Region
 
+    ''' <summary>The rows of the tree are JaltaRioTreeViewItem.</summary>
+    Protected Overrides Function GetContainerForItemOverride() As DependencyObject
+        Return New JaltaRioTreeViewItem
+    End Function
+
 End Class
