@@ -41,8 +41,9 @@ Public Class Menu_3_Principal
         AddHandler Item_Informacoes.Click, Sub() Menu_Principal.Exibindo_Informacoes = True
         Menu_Principal.Escritorio.Items.Add(Item_Informacoes)
 
-        Entrada(Menu_Principal.Escritorio, "Número de Série", "Licenca_Senha", Function() New Tela_Informar_Numero_Serie(Controlador_Geral(), True))
-        Entrada(Menu_Principal.Escritorio, "Usuários Ativos", "Tela_Usuarios_Ativos", Function() If(Ambiente.Fiscal.Geral.Executando_Fiscal, New Tela_Usuarios_Ativos_Fiscal, New Tela_Usuarios_Ativos))
+        Entrada(Menu_Principal.Escritorio, "Número de Série", "Numero_Serie", Function() New Tela_Informar_Numero_Serie(Controlador_Geral(), True))
+        Entrada(Menu_Principal.Escritorio, "Licenças", "Licencas", Function() If(Ambiente.Fiscal.Geral.Executando_Fiscal, New Tela_Licencas_Fiscal, New Tela_Licencas))
+        Entrada(Menu_Principal.Escritorio, "Usuários Ativos", "Usuarios_Ativos", Function() If(Ambiente.Fiscal.Geral.Executando_Fiscal, New Tela_Usuarios_Ativos_Fiscal, New Tela_Usuarios_Ativos))
     End Sub
 
     Private Shared Function Controlador_Geral() As S9_Classes.Classe_Geral

@@ -31,6 +31,13 @@ Public Class Licenca_Testes
     End Sub
 
     <Fact>
+    Public Sub Licenca_De_Modulo_Recusada_Antes_De_Substituir_A_Existente()
+        Dim Controlador As New Classe_Licencas With {.Tipo = "SERVIDOR_BRIDGE", .Serie = "123456", .Digito_Verificador = "7"}
+        Dim Erro = Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Incorreto)(Sub() Controlador.Substituir_Licenca_Rede())
+        Assert.Equal("Número de Série / Dígito Verificador", Erro.Nome_Campo)
+    End Sub
+
+    <Fact>
     Public Sub Edicao_Nao_Se_Liga_Sem_Licenca_Confirmada()
         Ambiente.Seguranca.Habilita_Corporate = True
         Ambiente.Seguranca.Habilita_Corporate_Plus = True
