@@ -19,6 +19,8 @@ Public Class Codigos_Enumeradores_Testes
         Assert.Equal(Tipos_Prod_Serv.Produto_Lote, Ex_Enumeradores.Ler_Item(Of Tipos_Prod_Serv, String)("L", False))
         Assert.Equal(Tipos_Prod_Serv.Grade_Pai, Ex_Enumeradores.Ler_Item(Of Tipos_Prod_Serv, String)("G", False))
         Assert.Equal("Servico", Ex_Enumeradores.Ler_Nome(Tipos_Prod_Serv.Servicos))
+        ' A type no member has (an empty new line) must not take the serial or lot branch.
+        Assert.False([Enum].IsDefined(GetType(Tipos_Prod_Serv), Ex_Enumeradores.Ler_Item(Of Tipos_Prod_Serv, String)("", False)))
     End Sub
 
     <Fact>

@@ -2,22 +2,23 @@ Namespace Enumerador
 
     ' Codes: the letters the product screens store in Prod_Serv.Tipo (G grade, L lote, S série,
     ' E edição, V serviço). Members that name the same type under another name share its value.
+    ' No member is 0, so a stored code that no member has (Ler_Item then gives 0) matches none.
     Public Enum Tipos_Prod_Serv
-        <Enumerador("S", "Serie")> Serie = 0
-        <Enumerador("V", "Servico")> Servico = 1
-        <Enumerador("L", "Lote")> Lote = 2
-        <Enumerador("G", "Grade")> Grade = 3
-        Produto = 4
-        <Enumerador("E", "Edicao")> Edicao = 5
-        Servico_Mercadorias_Terceiros = 6
-        Simples = 7
-        _Produto = 8
+        <Enumerador("S", "Serie")> Serie = 1
+        <Enumerador("V", "Servico")> Servico = 2
+        <Enumerador("L", "Lote")> Lote = 3
+        <Enumerador("G", "Grade")> Grade = 4
+        Produto = 5
+        <Enumerador("E", "Edicao")> Edicao = 6
+        Servico_Mercadorias_Terceiros = 7
+        Simples = 8
+        _Produto = 9
         <Enumerador("S", "Serie")> Produto_Serie = Serie
-        Composicao = 10
-        Normal = 11
-        Serv_Det_Tecnico = 12
-        Medicamento_Lote = 13
-        Veiculo = 14
+        Composicao = 11
+        Normal = 12
+        Serv_Det_Tecnico = 13
+        Medicamento_Lote = 14
+        Veiculo = 15
         <Enumerador("G", "Grade")> Com_Grade = Grade
         <Enumerador("E", "Edicao")> Produto_Composto = Edicao
         <Enumerador("S", "Serie")> Produto_Com_Serie = Serie
@@ -28,16 +29,16 @@ Namespace Enumerador
         <Enumerador("L", "Lote")> Produto_Lote = Lote
         <Enumerador("E", "Edicao")> Prod_Serv = Edicao
         <Enumerador("G", "Grade")> Grade_Pai = Grade
-        Mercadorias = 25
-        Outros = 26
-        PROD_SERV_OS = 27
-        Insumo = 28
-        SubProduto = 29
-        Roupa = 30
-        Livro = 31
-        Material = 32
-        Publicacao = 33
-        Itens_Estoque = 34
+        Mercadorias = 26
+        Outros = 27
+        PROD_SERV_OS = 28
+        Insumo = 29
+        SubProduto = 30
+        Roupa = 31
+        Livro = 32
+        Material = 33
+        Publicacao = 34
+        Itens_Estoque = 35
     End Enum
 
 End Namespace
