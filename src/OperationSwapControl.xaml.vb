@@ -120,7 +120,7 @@ Partial Public MustInherit Class OperationSwapControl
         ' Both Nothing and zero mean no operation was chosen.
         If _Detalhe_Operacao.Valor_Salvar Is Nothing OrElse _Detalhe_Operacao.Valor_Salvar = 0 Then
             Dim Mensagem_Erro = "O campo 'Operação' deve ser preenchido."
-            Exibir(_Tela_Pai.Grid_Raiz, Tela_Em_Si, "Atenção", Mensagem_Erro, , , , , 1, , JaltaRioTextBox_Operacao)
+            Dialogo.Exibir(_Tela_Pai.Grid_Raiz, Tela_Em_Si, "Atenção", Mensagem_Erro, , , , , 1, , JaltaRioTextBox_Operacao)
             JaltaRioTextBox_Operacao.Mensagem_Erro = Mensagem_Erro
             Exit Sub
         End If
@@ -132,13 +132,13 @@ Partial Public MustInherit Class OperationSwapControl
         Catch ex As Exception
             If Container Is Nothing Then Container = _Tela_Pai.Grid_Raiz
             If Container_Desabilitar Is Nothing Then Container_Desabilitar = Tela_Em_Si
-            Exibir(Container, Container_Desabilitar, "Atenção", ex.Message, , , , , 1, , JaltaRioTextBox_Operacao)
+            Dialogo.Exibir(Container, Container_Desabilitar, "Atenção", ex.Message, , , , , 1, , JaltaRioTextBox_Operacao)
             Exit Sub
         End Try
 
         'A validação ocorre apenas para os casos em que as operações possuem níveis úica, pois neste caso trocar de operações é sempre sinal de erro de usuário.. Para os outros casos é apenas um aviso..
         If Validar_Mesma_Operacao AndAlso _Detalhe_Operacao.Valor_Salvar = _Tela_Pai.Controlador_Movimento.Controlador_Operacoes.Linha.Ordem Then
-            Exibir(_Tela_Pai.Grid_Raiz, Tela_Em_Si, "Atenção", Controlador_Movimento.Entrada_Saida & " já utiliza a operação selecionada.", , , , , 1, , JaltaRioTextBox_Operacao)
+            Dialogo.Exibir(_Tela_Pai.Grid_Raiz, Tela_Em_Si, "Atenção", Controlador_Movimento.Entrada_Saida & " já utiliza a operação selecionada.", , , , , 1, , JaltaRioTextBox_Operacao)
             Exit Sub
         End If
 
@@ -152,7 +152,7 @@ Partial Public MustInherit Class OperationSwapControl
         'se a operação seleciona for diferente do regime tributario da entrada/saida é avisado para o usuário, pequenas divergencias podem ser corrigidas na criação da entrada/saida
         If Controlador_Movimento.Tipo_Operacao = Enumerador.Tipos_Operacao.Saida AndAlso Ler_Item(Of Enumerador.Tipos_Regime_Tributario, String)(Operation.CRT_Cli_For) <> Enumerador.Tipos_Regime_Tributario.Nenhum AndAlso Operation.CRT_Cli_For <> Controlador_Movimento.Controlador_Cli_For.Linha.Regime_Tributario Then
             Dim Mensagem_Erro = String.Format("A operação selecionada está configurada com o Regime Tributário '{1}', diferente do definido para o {0} informado. Favor corrigir.", If(Controlador_Movimento.Tipo_Operacao = Enumerador.Tipos_Operacao.Entrada, "fornecedor", "cliente"), Ler_Item(Of Enumerador.Tipos_Regime_Tributario, String)(Operation.CRT_Cli_For))
-            Exibir(_Tela_Pai.Grid_Raiz, Tela_Em_Si, "Atenção", Mensagem_Erro, , , , , 1, , JaltaRioTextBox_Operacao)
+            Dialogo.Exibir(_Tela_Pai.Grid_Raiz, Tela_Em_Si, "Atenção", Mensagem_Erro, , , , , 1, , JaltaRioTextBox_Operacao)
             JaltaRioTextBox_Operacao.Mensagem_Erro = Mensagem_Erro
             Exit Sub
         End If

@@ -329,7 +329,7 @@ Public Class ControleEdicaoLocal
 
     Private Sub B_Apagar_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles B_Apagar.Click
         ' The delete right is checked before the user is even asked to confirm.
-        If Not Seguranca.Classe_Segurancas.Consultar_Seguranca(S9_Ambiente.Ambiente.Usuario_Atual.Instancia.Ordem, "A_Fazer", Seguranca.Classe_Segurancas.Tipo_Funcao.Apagar_Registro, B_Apagar) Then Exit Sub
+        If Not S9_Funcoes.Seguranca.Classe_Segurancas.Consultar_Seguranca(S9_Ambiente.Ambiente.Usuario_Atual.Instancia.Ordem, "A_Fazer", S9_Funcoes.Seguranca.Classe_Segurancas.Tipo_Funcao.Apagar_Registro, B_Apagar) Then Exit Sub
         Dim Dlg As New Dialogo(Tela_Raiz, Tela_Em_Si, "Apagar", "Deseja apagar esse registro?", {"Sim", "Não"}, {"Estilo_Botao_Apagar", "Estilo_Botao_Busca"}, Dialogo_Padrao_Em_Foco:="Não")
         AddHandler Dlg.Dialogo_Concluido, AddressOf OnDeleteConfirmed
     End Sub
@@ -366,7 +366,7 @@ Public Class ControleEdicaoLocal
     Private Sub B_Gravar_Valida_Gravacao(sender As Object, e As JaltaRioControls.Valida_GravacaoEventArgs) Handles B_Gravar.Valida_Gravacao
         ' Ordem 0 means the row was never saved, so the insert right is checked; otherwise the
         ' change right is checked.
-        If Not Seguranca.Classe_Segurancas.Consultar_Seguranca(S9_Ambiente.Ambiente.Usuario_Atual.Instancia.Ordem, "A_Fazer", If(_Controlador.Linha.Ordem = 0, Seguranca.Classe_Segurancas.Tipo_Funcao.Inserir_Registro, Seguranca.Classe_Segurancas.Tipo_Funcao.Alterar_Registro), B_Gravar) Then
+        If Not S9_Funcoes.Seguranca.Classe_Segurancas.Consultar_Seguranca(S9_Ambiente.Ambiente.Usuario_Atual.Instancia.Ordem, "A_Fazer", If(_Controlador.Linha.Ordem = 0, S9_Funcoes.Seguranca.Classe_Segurancas.Tipo_Funcao.Inserir_Registro, S9_Funcoes.Seguranca.Classe_Segurancas.Tipo_Funcao.Alterar_Registro), B_Gravar) Then
             e.Ocorreu_Erro = True
             Exit Sub
         End If

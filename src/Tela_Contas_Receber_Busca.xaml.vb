@@ -608,7 +608,7 @@ Partial Public Class AccountsSearchScreen
             If _Verifica_Permissao_Tela_Configuracao IsNot Nothing Then 'A tela de contas a receber da loja não permite alterar a configuracao da tela pois aparece um botão 'aplicar'. Como ele é chamada para várias telas abaixo, não coloquei essa propriedade como True nas telas onde não iria aparecer esse botão, assim impossibilita da tela de configuracao abrir.
                 If Not _Verifica_Permissao_Tela_Configuracao.Pode_Acessar_Tela_Configuracao_Busca Then
 
-                    Exibir(_Tela_Raiz_Pai,
+                    Dialogo.Exibir(_Tela_Raiz_Pai,
                            Tela_Em_Si_Contas_Rec_Busca,
                            "Atenção",
                            "O funcionário '" & Ambiente.Usuario_Atual.Instancia.Apelido & "' não tem permissão para abrir a tela de configurações.",

@@ -134,7 +134,7 @@ Public Partial Class Tela_Enviar_NFe
             Dim nfeProc As nfeProc = Controlador.Retorna_nfeProc(0, If(NFe, Enumerador.Movimento.Identificacao_Documento.NFe, Enumerador.Movimento.Identificacao_Documento.NFCe))
             If nfeProc Is Nothing OrElse nfeProc.protNFe.infProt Is Nothing OrElse nfeProc.protNFe.infProt.nProt = "" Then
                 Controlador.Mensagem = "Nota não foi autorizada."
-                Exibir(Tela_Raiz, Tela_Em_Si, Titulo:="Atenção", Mensagem:="Nota não foi autorizada.", Opcao_1:="", Tamanho:=Tamanhos_Dialogo_Modal.Media, Botao_Padrao:=B_Danfe)
+                Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, Titulo:="Atenção", Mensagem:="Nota não foi autorizada.", Opcao_1:="", Tamanho:=Tamanhos_Dialogo_Modal.Media, Botao_Padrao:=B_Danfe)
             End If
             Controlador.Mensagem = "Imprimindo Danfe"
 
@@ -149,21 +149,21 @@ Public Partial Class Tela_Enviar_NFe
             End If
 
         Catch ex As Excecoes.NFe.Sem_XML_Para_Deserializar
-            Exibir(Tela_Raiz, Tela_Em_Si, Titulo:="Atenção", Mensagem:="O DANFE não pode ser impresso pois o XML não foi gerado.", Opcao_1:="", Tamanho:=Tamanhos_Dialogo_Modal.Media, Botao_Padrao:=B_Danfe)
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, Titulo:="Atenção", Mensagem:="O DANFE não pode ser impresso pois o XML não foi gerado.", Opcao_1:="", Tamanho:=Tamanhos_Dialogo_Modal.Media, Botao_Padrao:=B_Danfe)
         Catch ex As Exception
-            Exibir(Tela_Raiz, Tela_Em_Si, Titulo:="Atenção", Mensagem:=ex.Message, Opcao_1:="", Tamanho:=Tamanhos_Dialogo_Modal.Media, Botao_Padrao:=B_Danfe)
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, Titulo:="Atenção", Mensagem:=ex.Message, Opcao_1:="", Tamanho:=Tamanhos_Dialogo_Modal.Media, Botao_Padrao:=B_Danfe)
         End Try
     End Sub
 
     Public Sub B_Email_Click() Handles B_Email.Click
         ' The edition check applies to NFe only. NFCe goes straight to the permission check.
         If NFe AndAlso Not Ambiente.Seguranca.Habilita_Corporate_Plus Then
-            Exibir(Tela_Raiz, Tela_Em_Si, Titulo:="Atenção", Mensagem:="Essa função é exclusiva da versão Corporate Plus.", Opcao_1:="", Tamanho:=Tamanhos_Dialogo_Modal.Media, Botao_Padrao:=B_Email)
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, Titulo:="Atenção", Mensagem:="Essa função é exclusiva da versão Corporate Plus.", Opcao_1:="", Tamanho:=Tamanhos_Dialogo_Modal.Media, Botao_Padrao:=B_Email)
             Exit Sub
         End If
 
         If Not New Classe_Movimento_NFe_Permissoes_Email(_Identificacao_Documento).PERMITE_ENVIAR_EMAIL Then
-            Exibir(Tela_Raiz, Tela_Em_Si, Titulo:="Atenção", Mensagem:="O funcionário '" & Ambiente.Usuario_Atual.Instancia.Apelido & "' não tem permissão para enviar e-mail.", Opcao_1:="", Tamanho:=Tamanhos_Dialogo_Modal.Media, Botao_Padrao:=B_Email)
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, Titulo:="Atenção", Mensagem:="O funcionário '" & Ambiente.Usuario_Atual.Instancia.Apelido & "' não tem permissão para enviar e-mail.", Opcao_1:="", Tamanho:=Tamanhos_Dialogo_Modal.Media, Botao_Padrao:=B_Email)
             Exit Sub
         End If
 
@@ -177,7 +177,7 @@ Public Partial Class Tela_Enviar_NFe
         ' E-mail is allowed only when an authorization protocol is present. A null or empty
         ' protocol stops it here.
         If String.IsNullOrEmpty(Controlador.Linha.Protocolo_Autorizacao) Then
-            Exibir(Tela_Raiz, Tela_Em_Si, Titulo:="Atenção", Mensagem:="Não é possível enviar e-mail de uma nota não autorizada.", Opcao_1:="", Tamanho:=Tamanhos_Dialogo_Modal.Media, Botao_Padrao:=B_Email)
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, Titulo:="Atenção", Mensagem:="Não é possível enviar e-mail de uma nota não autorizada.", Opcao_1:="", Tamanho:=Tamanhos_Dialogo_Modal.Media, Botao_Padrao:=B_Email)
             Exit Sub
         End If
 

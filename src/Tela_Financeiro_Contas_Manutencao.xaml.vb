@@ -214,7 +214,7 @@ Partial Public Class AccountEntryScreen
         ' Correction is refused while edits are unsaved, and the message points the user to
         ' B_Gravar.
         If _DChecker.IsDirty Then
-            Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", "Existem alterações não gravadas. Antes de corrigir a conta, é necessário gravar as alterações.", , ,
+            Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", "Existem alterações não gravadas. Antes de corrigir a conta, é necessário gravar as alterações.", , ,
                    , "", , , B_Gravar)
             Return
 
@@ -234,7 +234,7 @@ Partial Public Class AccountEntryScreen
             Exibir_Tela(_Tela_Corrigir, Me.Tela_Raiz, Me.Tela_Em_Si, , , , , AddressOf ResetDirtyCheck)
 
         Catch ex As Exception
-            Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", ex.Message, , , , "", , , B_Buscar)
+            Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", ex.Message, , , , "", , , B_Buscar)
 
         End Try
 

@@ -262,13 +262,13 @@ Public Class PrintLayoutScreen
                         _DC.Start()
                         Button_Novo_Click()
                     Catch ex As JaltaRio_Classe_Dados.Excecoes.Falha_Insercao
-                        Exibir(Tela_Raiz, Tela_em_Si, "Atenção", ex.Message, Botao_Focado:=Button_Buscar)
+                        Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", ex.Message, Botao_Focado:=Button_Buscar)
                     Catch ex As JaltaRio_Classe_Dados.Excecoes.Falha_Exclusao
                         ' Falha_Exclusao exposes its text through Mensagem_Geral rather than
                         ' Message.
-                        Exibir(Tela_Raiz, Tela_em_Si, "Atenção", ex.Mensagem_Geral, Botao_Focado:=Button_Apagar)
+                        Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", ex.Mensagem_Geral, Botao_Focado:=Button_Apagar)
                     Catch ex As Exception
-                        Exibir(Tela_Raiz, Tela_em_Si, "Atenção", ex.Message, Botao_Focado:=Button_Apagar)
+                        Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", ex.Message, Botao_Focado:=Button_Apagar)
                     End Try
                 End If
             End Sub
@@ -327,7 +327,7 @@ Public Class PrintLayoutScreen
         AddHandler _Tela_Altera_Linha.Concluiu,
             Sub(Antes As Boolean)
                 If Controlador_Layout.Opcoes.Linha_Alteracao = 0 Then
-                    Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "Informe a linha a ser duplicada.", Botao_Focado:=Button_Duplica_Linha)
+                    Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "Informe a linha a ser duplicada.", Botao_Focado:=Button_Duplica_Linha)
                     Exit Sub
                 End If
 
@@ -352,7 +352,7 @@ Public Class PrintLayoutScreen
         AddHandler _Tela_Altera_Linha.Concluiu,
             Sub(Antes As Boolean)
                 If Controlador_Layout.Opcoes.Linha_Alteracao = 0 Then
-                    Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "Informe a linha a ser removida.", Botao_Focado:=Button_Remove_Linha)
+                    Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "Informe a linha a ser removida.", Botao_Focado:=Button_Remove_Linha)
                     Exit Sub
                 End If
 
@@ -413,7 +413,7 @@ Public Class PrintLayoutScreen
                 _DC.Forcar_Carregar(False)
                 ' Remove Coluna only acts on a non-zero column. Its quantity field is never read.
                 If Controlador_Layout.Opcoes.Linha_Alteracao = 0 Then
-                    Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "Informe a Coluna a ser removida.", Botao_Focado:=Button_Remove_Coluna)
+                    Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "Informe a Coluna a ser removida.", Botao_Focado:=Button_Remove_Coluna)
                     Exit Sub
                 End If
                 Grid_Layout.Excluir_Coluna(Controlador_Layout.Opcoes.Linha_Alteracao)
@@ -429,7 +429,7 @@ Public Class PrintLayoutScreen
     Private Sub Button_Apaga_Campo_Click(sender As Object, e As RoutedEventArgs) Handles Button_Apaga_Campo.Click
         ' Removing a field requires a selected item, and otherwise only shows a warning.
         If Grid_Layout.SelectedItem Is Nothing Then
-            Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "Selecione um campo para remover.", , , False, , Tamanhos_Dialogo_Modal.Medio, , Button_Apaga_Campo)
+            Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "Selecione um campo para remover.", , , False, , Tamanhos_Dialogo_Modal.Medio, , Button_Apaga_Campo)
             Exit Sub
         Else
             Grid_Layout.Remove_Item_Selecionado()
@@ -460,7 +460,7 @@ Public Class PrintLayoutScreen
                     End If
 
                 Catch ex As Exception
-                    Exibir(Tela_Raiz, Tela_em_Si, "Atenção", ex.Message, Botao_Focado:=Menu_Importar)
+                    Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", ex.Message, Botao_Focado:=Menu_Importar)
                 End Try
             Case "MENU_EXPORTAR"
                 Dim Filtro As String = ""
@@ -511,7 +511,7 @@ Public Class PrintLayoutScreen
                     End Select
                     Slider_Menu.Seleciona_UserControl(Of UserControl)(UC_Objeto, Objeto)
 
-                    Exibir(Tela_Raiz, Tela_em_Si, "Atenção", P.Message, , , False, , Tamanhos_Dialogo_Modal.Medio, , Objeto)
+                    Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", P.Message, , , False, , Tamanhos_Dialogo_Modal.Medio, , Objeto)
                     ' Exit Select leaves the outer menu Select, so a failed validation never
                     ' reaches the file dialog or the export.
                     Exit Select
@@ -527,7 +527,7 @@ Public Class PrintLayoutScreen
                     End Select
                     Slider_Menu.Seleciona_UserControl(Of UserControl)(UC_Objeto, Objeto)
 
-                    Exibir(Tela_Raiz, Tela_em_Si, "Atenção", Incorreto.Message, , , False, , Tamanhos_Dialogo_Modal.Medio, , Objeto)
+                    Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", Incorreto.Message, , , False, , Tamanhos_Dialogo_Modal.Medio, , Objeto)
                     Exit Select
                 End Try
 
@@ -1260,7 +1260,7 @@ Public Class PrintLayoutScreen
                 _Controlador_Layout.Habilita_Edicao = True
                 _Controlador_Layout.Habilita_Duplicar = False
             Catch ex As Exception
-                Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "Ocorreu um Erro:" & ex.Message, Botao_Focado:=Button_Duplicar)
+                Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "Ocorreu um Erro:" & ex.Message, Botao_Focado:=Button_Duplicar)
             End Try
         End If
 

@@ -320,7 +320,7 @@ Public Class Tela_Recebimento_Avulso
                 ' Without permission a warning is shown next to the options menu and the
                 ' configuration screen is not opened.
                 If Not _Permite_Abrir_Configuracao Then
-                    Exibir(Tela_Raiz, Tela_Em_Si,
+                    Dialogo.Exibir(Tela_Raiz, Tela_Em_Si,
                            "Atenção",
                            "O funcionário '" & Usuario_Atual.Instancia.Apelido & "' não tem permissão para abrir a tela de configurações.",
                            Nothing, Nothing, False, "",

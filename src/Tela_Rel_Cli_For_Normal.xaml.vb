@@ -80,7 +80,7 @@ Partial Public Class Tela_Rel_Cli_For_Normal
         'Trata a exception
         If e.Exception IsNot Nothing Then
 
-            Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", e.Exception.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, Nothing, AddressOf MoveFocusNext, "", TextAlignment.Center, False, True, False)
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", e.Exception.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, Nothing, AddressOf MoveFocusNext, "", TextAlignment.Center, False, True, False)
             Exit Sub
 
         End If
@@ -157,7 +157,7 @@ Partial Public Class Tela_Rel_Cli_For_Normal
             mensagem = ex.Message
 
             ' The callback slides to the page holding the faulty field and focuses it.
-            Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", mensagem, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, Nothing, Sub()
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", mensagem, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, Nothing, Sub()
                                                                                                                                               Slider_Menu.Seleciona_UserControl(UC, controle)
                                                                                                                                           End Sub, "", TextAlignment.Center, False, True, False)
             Exit Sub
@@ -175,12 +175,12 @@ Partial Public Class Tela_Rel_Cli_For_Normal
             End Select
 
             mensagem = ex.Message
-            Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", mensagem, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, Nothing, Sub()
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", mensagem, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, Nothing, Sub()
                                                                                                                                               Slider_Menu.Seleciona_UserControl(UC, controle)
                                                                                                                                           End Sub, "", TextAlignment.Center, False, True, False)
             Exit Sub
         Catch ex As Exception
-            Exibir(Tela_Raiz, Tela_Em_Si, "Erro", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, controle, Nothing, "", TextAlignment.Center, False, True, False)
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Erro", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, controle, Nothing, "", TextAlignment.Center, False, True, False)
         End Try
 
         'Exibe a tela de Espera

@@ -266,11 +266,11 @@ Partial Public Class NotifyingScreen
 
             End Select
 
-            Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", vc.Message, Nothing, Nothing, False, "", , Nothing, Get_Focus, Nothing, "", TextAlignment.Center, False, True, False)
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", vc.Message, Nothing, Nothing, False, "", , Nothing, Get_Focus, Nothing, "", TextAlignment.Center, False, True, False)
 
         Catch ex As Exception
 
-            Exibir(Tela_Raiz, Tela_Em_Si, "Erro", ex.Message, Nothing, Nothing, False, "", , Nothing, Get_Focus, Nothing, "", TextAlignment.Center, False, True, False)
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Erro", ex.Message, Nothing, Nothing, False, "", , Nothing, Get_Focus, Nothing, "", TextAlignment.Center, False, True, False)
 
         End Try
 
@@ -285,7 +285,7 @@ Partial Public Class NotifyingScreen
         ' opens.
         If e.Exception IsNot Nothing Then
 
-            Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", e.Exception.Message, Nothing, Nothing, False, "", , Nothing, Nothing, Sub() Me.MoveFocus(New Input.TraversalRequest(Input.FocusNavigationDirection.Next)), "", TextAlignment.Center, False, True, False)
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", e.Exception.Message, Nothing, Nothing, False, "", , Nothing, Nothing, Sub() Me.MoveFocus(New Input.TraversalRequest(Input.FocusNavigationDirection.Next)), "", TextAlignment.Center, False, True, False)
 
             Exit Sub
 

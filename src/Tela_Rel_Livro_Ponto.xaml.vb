@@ -127,9 +127,9 @@ Partial Public Class Tela_Rel_Livro_Ponto
                     Objeto_Foco = Dtp_Fim
                     Dtp_Fim.Mensagem_Erro = ex.Message
             End Select
-            Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Objeto_Foco, Nothing, "", TextAlignment.Center, False, True, False)
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Objeto_Foco, Nothing, "", TextAlignment.Center, False, True, False)
         Catch ex As Exception
-            Exibir(Tela_Raiz, Tela_Em_Si, "Erro", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Objeto_Foco, Nothing, "", TextAlignment.Center, False, True, False)
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Erro", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Objeto_Foco, Nothing, "", TextAlignment.Center, False, True, False)
         End Try
     End Sub
 
@@ -249,7 +249,7 @@ Partial Public Class Tela_Rel_Livro_Ponto
         ' A failed search shows its message, moves focus to the next element and never opens the
         ' report.
         If e.Exception IsNot Nothing Then
-            Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", e.Exception.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Nothing, New CallBack_Opcional(Sub() MoveFocus(New TraversalRequest(FocusNavigationDirection.Next))), "", TextAlignment.Center, False, True, False)
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", e.Exception.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Nothing, New CallBack_Opcional(Sub() MoveFocus(New TraversalRequest(FocusNavigationDirection.Next))), "", TextAlignment.Center, False, True, False)
             Exit Sub
         End If
 

@@ -757,12 +757,12 @@ Partial Public Class CustomerSupplierDetailsView
         If Not Tela_Pai.Controlador_Cli_For.Configuracao.MOSTRAR_CIDADE_ESTADO Then Exit Sub
 
         IBGE_Atencao.Width = 0
-        Ocultar(IBGE_Atencao, 200, 0, Nothing,
+        Extensoes_Opacidade.Ocultar(IBGE_Atencao, 200, 0, Nothing,
             True)
         IBGE_Atencao.Margin = New Thickness(0)
         IBGE_OK.Width = 0
         IBGE_OK.Margin = New Thickness(0)
-        Ocultar(IBGE_OK, 200, 0, Nothing,
+        Extensoes_Opacidade.Ocultar(IBGE_OK, 200, 0, Nothing,
             True)
 
     End Sub
@@ -772,13 +772,13 @@ Partial Public Class CustomerSupplierDetailsView
         If Not Tela_Pai.Controlador_Cli_For.Configuracao.MOSTRAR_CIDADE_ESTADO Then Exit Sub
 
         IBGE_Atencao.Width = 0
-        Ocultar(IBGE_Atencao, 200, 0, Nothing,
+        Extensoes_Opacidade.Ocultar(IBGE_Atencao, 200, 0, Nothing,
             True)
         IBGE_Atencao.Margin = New Thickness(0)
         IBGE_Atencao.Visibility = Windows.Visibility.Collapsed
         IBGE_OK.Width = 18
         IBGE_OK.Visibility = Windows.Visibility.Hidden
-        Exibir(IBGE_OK, 200, 0, Nothing,
+        Extensoes_Opacidade.Exibir(IBGE_OK, 200, 0, Nothing,
             True)
 
         IBGE_OK.Margin = New Thickness(3, 0, 0, 0)
@@ -788,11 +788,11 @@ Partial Public Class CustomerSupplierDetailsView
     Public Sub Exibe_Icone_IBGE_Atencao()
 
         IBGE_OK.Width = 0
-        Ocultar(IBGE_OK, 200, 0, Nothing, True)
+        Extensoes_Opacidade.Ocultar(IBGE_OK, 200, 0, Nothing, True)
         IBGE_OK.Margin = New Thickness(0)
         IBGE_OK.Visibility = Windows.Visibility.Collapsed
         IBGE_Atencao.Width = 18
-        Exibir(IBGE_Atencao, 200, 0, Nothing, True)
+        Extensoes_Opacidade.Exibir(IBGE_Atencao, 200, 0, Nothing, True)
         IBGE_Atencao.Visibility = Windows.Visibility.Visible
         IBGE_Atencao.Margin = New Thickness(3, 0, 0, 0)
 

@@ -159,7 +159,7 @@ Partial Public Class NewContactControl
 
         ' Checks the Inserir permission for an unsaved contact (Ordem 0) and Atualizar otherwise.
         ' On refusal nothing is saved.
-        If Not Seguranca.Classe_Segurancas.Consultar_Seguranca(Usuario_Atual.Instancia.Ordem, "Cli_For", If(_Controlador_Cli_For.Controlador_Contatos.Linha.Ordem = 0, Seguranca.Classe_Segurancas.Tipo_Funcao.Inserir, Seguranca.Classe_Segurancas.Tipo_Funcao.Atualizar), B_Gravar) Then
+        If Not S9_Funcoes.Seguranca.Classe_Segurancas.Consultar_Seguranca(Usuario_Atual.Instancia.Ordem, "Cli_For", If(_Controlador_Cli_For.Controlador_Contatos.Linha.Ordem = 0, S9_Funcoes.Seguranca.Classe_Segurancas.Tipo_Funcao.Inserir, S9_Funcoes.Seguranca.Classe_Segurancas.Tipo_Funcao.Atualizar), B_Gravar) Then
             e.Ocorreu_Erro = True
             Exit Sub
         End If
