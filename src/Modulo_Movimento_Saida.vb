@@ -123,4 +123,27 @@ Public Module Modulo_Movimento_Saida
                                                      _Usuario_Bloqueio_Desconto)
     End Function
 
+    ''' <summary>
+    ''' Shows the fiscal observations of the movement in a borderless modal window over the screen,
+    ''' which is the panel's data context; closing the panel closes the window.
+    ''' </summary>
+    Public Sub Exibir_Tela_Observacoes(Tela As Object, Controlador_Movimento As Classe_Movimento)
+        Dim _Window As Window
+        Dim _Tela As New UC_Movimento_Obs_Fiscais(Controlador_Movimento)
+
+        _Tela.DataContext = Tela
+        _Window = New Window With {
+            .Content = _Tela,
+            .AllowsTransparency = True,
+            .WindowStyle = WindowStyle.None,
+            .Background = Brushes.Transparent,
+            .WindowStartupLocation = WindowStartupLocation.CenterScreen}
+
+        AddHandler _Tela.Fechou_Tela, Sub()
+                                          _Window.Close()
+                                      End Sub
+
+        _Window.ShowDialog()
+    End Sub
+
 End Module

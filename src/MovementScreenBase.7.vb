@@ -483,22 +483,7 @@ Partial Public MustInherit Class MovementScreenBase
     ''' the control raises Fechou_Tela.
     ''' </summary>
     Protected Sub Exibir_Tela_Observacoes(Controlador_Movimento As Classe_Movimento)
-        Dim _Window As Window
-        Dim _Tela As New UC_Movimento_Obs_Fiscais(Controlador_Movimento)
-
-        _Tela.DataContext = Me
-        _Window = New Window With {
-            .Content = _Tela,
-            .AllowsTransparency = True,
-            .WindowStyle = WindowStyle.None,
-            .Background = Brushes.Transparent,
-            .WindowStartupLocation = WindowStartupLocation.CenterScreen}
-
-        AddHandler _Tela.Fechou_Tela, Sub()
-                                          _Window.Close()
-                                      End Sub
-
-        _Window.ShowDialog()
+        Modulo_Movimento_Saida.Exibir_Tela_Observacoes(Me, Controlador_Movimento)
     End Sub
 
     Protected Overridable Async Function Funcoes_Pos_Envio_NFe() As Task

@@ -1075,4 +1075,115 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
 #End Region
 
+#Region "Ticket as the sale screens print it"
+
+    Public Sub B_Ticket_MouseUp()
+        Chamar_Imprimir_Ticket()
+    End Sub
+
+    ''' <summary>
+    ''' A saved sale, the ticket permission, the sale screen's and the operation's rules on effected
+    ''' sales and the print rule come first. The layout is the branch's default, else the
+    ''' operation's model, else the one the user picks; Acao_Apos_Ticket runs after each exit.
+    ''' </summary>
+    Protected Overridable Sub Chamar_Imprimir_Ticket()
+        Acao_Apos_Ticket = AddressOf Retorna_Objeto_Foco_Aba_Atual
+        Dim Mensagem As String = Nothing
+        Dim Operacao = Controlador_Movimento.Controlador_Operacoes.Linha
+        If Controlador_Movimento.Linha_Nova Then
+            Mensagem = "Encontre ou grave uma " & Controlador_Movimento.Entrada_Saida_Minusculo & "."
+        ElseIf Not Controlador_Movimento.Permissoes_Movimento.PODE_IMPRIMIR_TICKET("O funcionário '" & Ambiente.Usuario_Atual.Instancia.Apelido & "' não tem permissão para imprimir Ticket.") Then
+            Mensagem = "O funcionário '" & Ambiente.Usuario_Atual.Instancia.Apelido & "' não tem permissão para imprimir Ticket."
+        ElseIf Controlador_Movimento.Configuracoes_Movimento.NAO_PERMITE_IMPRESSAO_TICKET_ANTES_EFETIVAR AndAlso Not Controlador_Movimento.Linha.Efetivado_Estoque AndAlso Not Controlador_Movimento.Linha.Efetivado_Financeiro Then
+            Mensagem = "A tela está configurada para não permitir a impressão de ticket sem antes efetivar a Saída."
+        ElseIf Operacao.Ticket_Efetivado AndAlso Operacao.Movimenta_Dinheiro AndAlso Not Controlador_Movimento.Linha.Efetivado_Financeiro Then
+            Mensagem = "A operação está configurada para permitir a emissão do ticket após a efetivação."
+        End If
+        If Mensagem IsNot Nothing Then
+            Exibir_Dialogo("Atenção", Mensagem, Retorna_Objeto_Foco_Aba_Atual(), False, Acao_Apos_Ticket)
+            Exit Sub
+        End If
+        If Not Permitir_Impressao() Then Exit Sub
+
+        ' Operations that ask for it show the fiscal observations before the ticket.
+        If Operacao.Mostrar_Tela_Ticket Then Modulo_Movimento_Saida.Exibir_Tela_Observacoes(Me, Controlador_Movimento)
+
+        Dim Ordem_Layout As Int32 = 0
+        If Operacao.Padrao_Cadastro_Filiais_Ticket Then
+            Ordem_Layout = Ambiente.Filial_Atual.Instancia.Ordem_Layout_Impressao_Ticket_Saida
+        ElseIf Operacao.Usar_Seguinte_Modelo_Ticket Then
+            Ordem_Layout = Operacao.Ordem_Layout_Impressao_Ticket
+        End If
+
+        If Ordem_Layout <> 0 Then
+            Using ctx = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+                Dim Layout_Ticket As Layout_Impressao = (From Layout As Layout_Impressao In ctx.Set(Of Layout_Impressao)() Where Layout.Ordem = Ordem_Layout Select Layout).FirstOrDefault
+                If Layout_Ticket Is Nothing Then
+                    Exibir_Dialogo("Atenção", "Layout de ticket padrão não encontrado.")
+                    Exit Sub
+                End If
+                Busca_Basico_Ticket_Selecionou_Entidade({Layout_Ticket}.ToList)
+            End Using
+        ElseIf Operacao.Padrao_Cadastro_Filiais_Ticket OrElse Operacao.Usar_Seguinte_Modelo_Ticket Then
+            Exibir_Dialogo("Atenção", "Nenhum layout de ticket padrão definido.")
+        Else
+            ' Over the shortcut screen the search anchors to its ticket button, with smaller margins.
+            Dim Containers = Containers_Atalho()
+            Dim Foco As Control = _UC_Movimento_Prod_Serv_Cabecalho.Busca_ProdServ
+            Dim Tamanho_Tela As New Thickness(250, 150, 250, 150)
+            If Containers(0) IsNot Tela_Raiz Then Foco = Tela_Atalho.B_Ticket : Tamanho_Tela = New Thickness(150, 50, 150, 50)
+
+            Dim tipo_Layout As String = Ex_Enumeradores.Ler_Codigo(Enumerador.Layout_Configuravel.Enum_Tipos_Layout.Recibo_PIMACO)
+            Dim Busca = New Tela_Busca_Basicos(Of Layout_Impressao, Layout_Impressao)(Containers(0), Containers(1), "Layouts de Tickets - Busca",
+                                                                                     Foco, Nothing, "", Nothing,
+                                                                                     Function(F) F.Tipo_Layout = tipo_Layout,
+                                                                                     {"Nome", "Ordem", "Formato_Layout"}, "", {"Nome"}, Nothing,
+                                                                                     Tamanho_Tela, Nothing, False, False, Nothing, Nothing,
+                                                                                     Ambiente.Estilo_Borda_Fundo_Modulos.Padrao, 0, True, True, True, "", Nothing,
+                                                                                     S9DbContext.Modelo_Base.Padrao, Nothing)
+            AddHandler Busca.Selecionou_Entidade, AddressOf Busca_Basico_Ticket_Selecionou_Entidade
+            AddHandler Busca.Fechou_Janela, Sub() If Acao_Apos_Ticket IsNot Nothing Then Acao_Apos_Ticket()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Nothing exits without the after-ticket action; an empty list skips printing but runs it.
+    ''' A layout format of "M" is the matrix-printer flag.
+    ''' </summary>
+    Protected Sub Busca_Basico_Ticket_Selecionou_Entidade(Entidades_Selecionadas As List(Of Layout_Impressao))
+        If Entidades_Selecionadas Is Nothing Then Exit Sub
+        Dim Linha As Layout_Impressao = Entidades_Selecionadas.FirstOrDefault
+        If Linha IsNot Nothing Then
+            Impressao_Ticket_Customizada(Linha.Ordem, Linha.Formato_Layout = "M")
+            Grava_Log_V2(Acao_INTERMEDIARIO.Imprimiu, "Imprimiu Ticket " & Linha.Nome, True, True)
+        End If
+        If Acao_Apos_Ticket IsNot Nothing Then Acao_Apos_Ticket()
+    End Sub
+
+    ''' <summary>
+    ''' Prints on the computer's default ticket printer, or on the one the user picks (a blank choice
+    ''' cancels quietly), behind a wait indicator.
+    ''' </summary>
+    Private Sub Impressao_Ticket_Customizada(Ordem_Layout As Int32, Optional Ticket_Matricial As Boolean = False)
+        Dim UC_Espera As New Espera_Circular
+        Dim pasta_destino As String = Ambiente.Computador_Atual.Impressora_Padrao_Ticket
+        If String.IsNullOrWhiteSpace(pasta_destino) Then
+            pasta_destino = Relatorio.Mostrar_Tela_Selecionar_Impressora.Nome
+            If String.IsNullOrWhiteSpace(pasta_destino) Then Exit Sub
+        End If
+        Try
+            Modulo_Animacoes.Exibir_Tela(UC_Espera, Tela_Raiz, Tela_Em_Si, False, 300, 0, True,
+                                         New Animacoes.Opacidade_CallBack(Sub() Modulo_Relatorios.Imprimir_Relatorio_Paginado_v2(Tipos_Relatorio.Movimento, -1, "", Ordem_Layout,
+                                                                                                                                False, True, pasta_destino, True)))
+        Catch ex As S9_Excecao.Excecoes.Validacao.Lista_Esta_Vazia
+            Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
+            Exibir_Dialogo("Atenção", "Não é possível realizar a impressão. Selecione um movimento que contenha carnês.")
+        Catch ex As Exception
+            Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
+            Exibir_Dialogo("Atenção", ex.Message, Retorna_Objeto_Foco_Aba_Atual())
+        End Try
+    End Sub
+
+#End Region
+
 End Class
