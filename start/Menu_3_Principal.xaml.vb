@@ -43,6 +43,7 @@ Public Class Menu_3_Principal
 
         Entrada(Menu_Principal.Escritorio, "Número de Série", "Numero_Serie", Function() New Tela_Informar_Numero_Serie(Controlador_Geral(), True))
         Entrada(Menu_Principal.Escritorio, "Licenças", "Licencas", Function() If(Ambiente.Fiscal.Geral.Executando_Fiscal, New Tela_Licencas_Fiscal, New Tela_Licencas))
+        Entrada(Menu_Principal.Escritorio, "Liberação Corporate Plus", "Liberacao_Corporate_Plus", Function() If(Ambiente.Fiscal.Geral.Executando_Fiscal, New Tela_Informar_Codigo_Liberacao_Corporate_Plus_Fiscal, New Tela_Informar_Codigo_Liberacao_Corporate_Plus))
         Entrada(Menu_Principal.Escritorio, "Usuários Ativos", "Usuarios_Ativos", Function() If(Ambiente.Fiscal.Geral.Executando_Fiscal, New Tela_Usuarios_Ativos_Fiscal, New Tela_Usuarios_Ativos))
     End Sub
 
