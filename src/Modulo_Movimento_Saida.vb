@@ -146,4 +146,67 @@ Public Module Modulo_Movimento_Saida
         _Window.ShowDialog()
     End Sub
 
+    ''' <summary>
+    ''' Exits without touching the permissions when the control does not exist yet or no customer is
+    ''' chosen (Ordem 0), so earlier values stay in place.
+    ''' </summary>
+    Public Sub Validar_Configuracoes_Financeiro_Cli_For(Tela_Recebimento As ReceiptPaymentScreen, Controlador_Movimento As Classe_Movimento)
+        If Tela_Recebimento Is Nothing Then Exit Sub
+        If Controlador_Movimento.Controlador_Cli_For.Linha.Ordem = 0 Then Exit Sub
+
+        Tela_Recebimento.Controlador.Controlador_Cartoes.Permissoes_Cli_For.Compra_Cartao_Convenio = Controlador_Movimento.Controlador_Cli_For.Linha.Compra_Cartao_Convenio
+        Tela_Recebimento.Controlador.Controlador_Cartoes.Permissoes_Cli_For.Compra_Cartao_Credito = Controlador_Movimento.Controlador_Cli_For.Linha.Compra_Cartao_Credito
+        Tela_Recebimento.Controlador.Controlador_Cartoes.Permissoes_Cli_For.Compra_Cartao_Debito = Controlador_Movimento.Controlador_Cli_For.Linha.Compra_Cartao_Debito
+        Tela_Recebimento.Controlador.Controlador_Cheques.Permissoes_Cli_For.Compra_Cheque = Controlador_Movimento.Controlador_Cli_For.Linha.Compra_Cheque
+        Tela_Recebimento.Controlador.Controlador_Cheques.Permissoes_Cli_For.Compra_Cheque_Pre = Controlador_Movimento.Controlador_Cli_For.Linha.Compra_Cheque_Pre
+        Tela_Recebimento.Controlador.Controlador_Parcelamento.Permissoes_Cli_For.Compra_Parcelado_Boleto = Controlador_Movimento.Controlador_Cli_For.Linha.Compra_Parcelado_Boleto
+        Tela_Recebimento.Controlador.Controlador_Parcelamento.Permissoes_Cli_For.Compra_Parcelado_Carne = Controlador_Movimento.Controlador_Cli_For.Linha.Compra_Parcelado_Carne
+        Tela_Recebimento.Controlador.Controlador_Parcelamento.Permissoes_Cli_For.Compra_Parcelado_Carteira = Controlador_Movimento.Controlador_Cli_For.Linha.Compra_Parcelado_Carteira
+        ' The overdue account flag is always cleared here, whatever the customer's payment
+        ' permissions.
+        Tela_Recebimento.Controlador.Cliente_Com_Conta_Em_Atraso = False
+    End Sub
+
+    ''' <summary>
+    ''' Price table validation is switched off first, so it stays off when there are no items or no
+    ''' matching tables.
+    ''' </summary>
+    Public Sub Validar_Configuracoes_Financeiro_Tabela_Preco(Tela_Recebimento As ReceiptPaymentScreen, Controlador_Movimento As Classe_Movimento)
+        If Tela_Recebimento Is Nothing Then Exit Sub
+
+        Tela_Recebimento.Controlador.Controlador_Cartoes.Permissoes_Tabela_Preco.Validar = False
+        Tela_Recebimento.Controlador.Controlador_Cheques.Permissoes_Tabela_Preco.Validar = False
+        Tela_Recebimento.Controlador.Controlador_Parcelamento.Permissoes_Tabela_Preco.Validar = False
+
+
+        If Controlador_Movimento.Controlador_Itens.Lista_Sem_Excluidos.Count > 0 Then
+            ' Each item is read as Movimento_Item_Saida; the distinct price table codes of the
+            ' non-deleted items limit the query below.
+            Dim Tabelas_Preco_Cli_For = (From x As Movimento_Item In Controlador_Movimento.Controlador_Itens.Lista_Sem_Excluidos
+                                             Let Item As Movimento_Item_Saida = x
+                                             Select Item.Ordem_Preco).Distinct
+
+            If Tabelas_Preco_Cli_For.Any = False Then Exit Sub
+
+            Dim Lista As Tabelas_Preco() = Nothing
+            ' The tables are loaded into an array before the context is disposed, so the
+            ' permission transfer below does not touch the connection.
+            Using Db = S9DbContext.Conectar_S9_Real()
+                Dim Consulta = From x As Tabelas_Preco In Db.[Set](Of Tabelas_Preco)()
+                               Let X_Tabela = x
+                               Where Tabelas_Preco_Cli_For.Contains(X_Tabela.Ordem)
+                               Select X_Tabela
+
+                Lista = Consulta.ToArray
+            End Using
+
+            If Lista.Any = False Then Exit Sub
+
+            Tela_Recebimento.Controlador.Controlador_Cartoes.Permissoes_Tabela_Preco.Transfere_Configuracoes_Tabela_Preco(Lista)
+            Tela_Recebimento.Controlador.Controlador_Cheques.Permissoes_Tabela_Preco.Transfere_Configuracoes_Tabela_Preco(Lista)
+            Tela_Recebimento.Controlador.Controlador_Parcelamento.Permissoes_Tabela_Preco.Transfere_Configuracoes_Tabela_Preco(Lista)
+        End If
+
+    End Sub
+
 End Module

@@ -792,9 +792,30 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     End Sub
 
     ''' <summary>
-    ''' Hook for derived screens, empty by default. It runs before the price table changes.
+    ''' The payment panel takes the customer's payment permissions and the rules of the items'
+    ''' price tables, as on the other sale screen.
     ''' </summary>
+    Protected Sub Validar_Configuracoes_Financeiro_Cli_For()
+        Modulo_Movimento_Saida.Validar_Configuracoes_Financeiro_Cli_For(_UC_Recebimento_Pagamento, Controlador_Movimento)
+    End Sub
+
     Protected Overridable Sub Validar_Configuracoes_Financeiro_Tabela_Preco()
+        Modulo_Movimento_Saida.Validar_Configuracoes_Financeiro_Tabela_Preco(_UC_Recebimento_Pagamento, Controlador_Movimento)
+    End Sub
+
+    ''' <summary>
+    ''' Changes the sale's price table and reprices; when repricing is refused the previous table
+    ''' comes back. This layout shows no price-table box to resync.
+    ''' </summary>
+    Private Async Sub Confirmar_Troca_Tabela_Preco(Ordem_Tabela As Integer)
+        Validar_Configuracoes_Financeiro_Tabela_Preco()
+        Dim Tabela_Anterior As Integer = Controlador_Movimento.Linha.Ordem_Tabela_Preco
+        Controlador_Movimento.Atualizar_Precos = Controlador_Movimento.Configuracoes_Movimento.ALTERA_TABELA_COM_PRODUTO
+        Controlador_Movimento.Linha.Ordem_Tabela_Preco = Ordem_Tabela
+        If Not Await Controlador_Movimento.Atualizar_Precos_Verificando_S9Pay(Controlador_Movimento.Configuracoes_Movimento.PUXA_PRECO_TABELA) Then
+            Controlador_Movimento.Linha.Ordem_Tabela_Preco = Tabela_Anterior
+            Grava_Log_V2(Acao_INTERMEDIARIO.Movimento, "Fez a troca Tabela de Precos pela tela de Troca Tabela de Precos")
+        End If
     End Sub
 
     ''' <summary>

@@ -135,20 +135,7 @@ Partial Public Class Tela_Movimento_Saida
     ''' chosen (Ordem 0), so earlier values stay in place.
     ''' </summary>
     Protected Sub Validar_Configuracoes_Financeiro_Cli_For()
-        If Me._UC_Recebimento_Pagamento Is Nothing Then Exit Sub
-        If Me.Controlador_Movimento.Controlador_Cli_For.Linha.Ordem = 0 Then Exit Sub
-
-        Me._UC_Recebimento_Pagamento.Controlador.Controlador_Cartoes.Permissoes_Cli_For.Compra_Cartao_Convenio = Me.Controlador_Movimento.Controlador_Cli_For.Linha.Compra_Cartao_Convenio
-        Me._UC_Recebimento_Pagamento.Controlador.Controlador_Cartoes.Permissoes_Cli_For.Compra_Cartao_Credito = Me.Controlador_Movimento.Controlador_Cli_For.Linha.Compra_Cartao_Credito
-        Me._UC_Recebimento_Pagamento.Controlador.Controlador_Cartoes.Permissoes_Cli_For.Compra_Cartao_Debito = Me.Controlador_Movimento.Controlador_Cli_For.Linha.Compra_Cartao_Debito
-        Me._UC_Recebimento_Pagamento.Controlador.Controlador_Cheques.Permissoes_Cli_For.Compra_Cheque = Me.Controlador_Movimento.Controlador_Cli_For.Linha.Compra_Cheque
-        Me._UC_Recebimento_Pagamento.Controlador.Controlador_Cheques.Permissoes_Cli_For.Compra_Cheque_Pre = Me.Controlador_Movimento.Controlador_Cli_For.Linha.Compra_Cheque_Pre
-        Me._UC_Recebimento_Pagamento.Controlador.Controlador_Parcelamento.Permissoes_Cli_For.Compra_Parcelado_Boleto = Me.Controlador_Movimento.Controlador_Cli_For.Linha.Compra_Parcelado_Boleto
-        Me._UC_Recebimento_Pagamento.Controlador.Controlador_Parcelamento.Permissoes_Cli_For.Compra_Parcelado_Carne = Me.Controlador_Movimento.Controlador_Cli_For.Linha.Compra_Parcelado_Carne
-        Me._UC_Recebimento_Pagamento.Controlador.Controlador_Parcelamento.Permissoes_Cli_For.Compra_Parcelado_Carteira = Me.Controlador_Movimento.Controlador_Cli_For.Linha.Compra_Parcelado_Carteira
-        ' The overdue account flag is always cleared here, whatever the customer's payment
-        ' permissions.
-        Me._UC_Recebimento_Pagamento.Controlador.Cliente_Com_Conta_Em_Atraso = False
+        Modulo_Movimento_Saida.Validar_Configuracoes_Financeiro_Cli_For(_UC_Recebimento_Pagamento, Controlador_Movimento)
     End Sub
 
     ''' <summary>
@@ -156,41 +143,7 @@ Partial Public Class Tela_Movimento_Saida
     ''' matching tables.
     ''' </summary>
     Protected Overrides Sub Validar_Configuracoes_Financeiro_Tabela_Preco()
-        If Me._UC_Recebimento_Pagamento Is Nothing Then Exit Sub
-
-        Me._UC_Recebimento_Pagamento.Controlador.Controlador_Cartoes.Permissoes_Tabela_Preco.Validar = False
-        Me._UC_Recebimento_Pagamento.Controlador.Controlador_Cheques.Permissoes_Tabela_Preco.Validar = False
-        Me._UC_Recebimento_Pagamento.Controlador.Controlador_Parcelamento.Permissoes_Tabela_Preco.Validar = False
-
-
-        If Me.Controlador_Movimento.Controlador_Itens.Lista_Sem_Excluidos.Count > 0 Then
-            ' Each item is read as Movimento_Item_Saida; the distinct price table codes of the
-            ' non-deleted items limit the query below.
-            Dim Tabelas_Preco_Cli_For = (From x As Movimento_Item In Me.Controlador_Movimento.Controlador_Itens.Lista_Sem_Excluidos
-                                             Let Item As Movimento_Item_Saida = x
-                                             Select Item.Ordem_Preco).Distinct
-
-            If Tabelas_Preco_Cli_For.Any = False Then Exit Sub
-
-            Dim Lista As Tabelas_Preco() = Nothing
-            ' The tables are loaded into an array before the context is disposed, so the
-            ' permission transfer below does not touch the connection.
-            Using Db = S9DbContext.Conectar_S9_Real()
-                Dim Consulta = From x As Tabelas_Preco In Db.[Set](Of Tabelas_Preco)()
-                               Let X_Tabela = x
-                               Where Tabelas_Preco_Cli_For.Contains(X_Tabela.Ordem)
-                               Select X_Tabela
-
-                Lista = Consulta.ToArray
-            End Using
-
-            If Lista.Any = False Then Exit Sub
-
-            Me._UC_Recebimento_Pagamento.Controlador.Controlador_Cartoes.Permissoes_Tabela_Preco.Transfere_Configuracoes_Tabela_Preco(Lista)
-            Me._UC_Recebimento_Pagamento.Controlador.Controlador_Cheques.Permissoes_Tabela_Preco.Transfere_Configuracoes_Tabela_Preco(Lista)
-            Me._UC_Recebimento_Pagamento.Controlador.Controlador_Parcelamento.Permissoes_Tabela_Preco.Transfere_Configuracoes_Tabela_Preco(Lista)
-        End If
-
+        Modulo_Movimento_Saida.Validar_Configuracoes_Financeiro_Tabela_Preco(_UC_Recebimento_Pagamento, Controlador_Movimento)
     End Sub
 #Region "Desefetivar"
     ''' <summary>
