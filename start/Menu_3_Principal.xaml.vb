@@ -19,12 +19,20 @@ Public Class Menu_3_Principal
     Private Sub Menu_3_Principal_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         Menu_Principal.Conteudo_Inicial = New Menu_UC_Boas_Vindas
 
-        If Not Verificacao_Licenca.Verificar(Menu_Principal) Then
+        ' A check that cannot be made (the licence data unreadable ...) counts as not met.
+        Dim Liberado As Boolean
+        Try
+            Liberado = Verificacao_Licenca.Verificar(Menu_Principal)
+        Catch ex As Exception
+            MessageBox.Show(Me, "Não foi possível verificar a licença do sistema." & vbNewLine & ex.Message, "Atenção", MessageBoxButton.OK, MessageBoxImage.Warning)
+        End Try
+        If Not Liberado Then
             Application.Current.Shutdown()
             Exit Sub
         End If
 
         Montar_Menu()
+        ' The notice board (CountSearchScreen) opens here first, docked under Escritório, once it is in the build.
     End Sub
 
     ''' <summary>
