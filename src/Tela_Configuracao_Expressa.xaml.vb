@@ -144,7 +144,7 @@ Public Class Tela_Configuracao_Expressa
 
         ' The dialog appears only when a catch block set a message. _Controle receives focus
         ' afterwards.
-        If Not String.IsNullOrWhiteSpace(_Mensagem) Then Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", _Mensagem, , , , , Tamanhos_Dialogo_Modal.Pequena,, _Controle)
+        If Not String.IsNullOrWhiteSpace(_Mensagem) Then Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", _Mensagem, , , , , Tamanhos_Dialogo_Modal.Pequena,, _Controle)
 
     End Sub
 

@@ -560,9 +560,9 @@ Public Class PrintLayoutScreen
                             ' exported file reflects what is on screen.
                             Converte_Lista_Itens(True)
                             Controlador_Layout.Exportar_Arquivo(Salvar.FileName)
-                            Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "Arquivo gerado em " & .FileName)
+                            Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "Arquivo gerado em " & .FileName)
                         Catch ex As Exception
-                            Exibir(Tela_Raiz, Tela_em_Si, "Erro", ex.Message)
+                            Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Erro", ex.Message)
                         End Try
                     End If
                 End With
@@ -765,7 +765,7 @@ Public Class PrintLayoutScreen
             Ocultar_Tela(_Espera_Circular_Editar, 200, 0, True, Sub()
                                                                     If Tela_Carregada Then
                                                                         Novo()
-                                                                        Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "Registro não encontrado.")
+                                                                        Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "Registro não encontrado.")
 
                                                                     Else
                                                                         Slider_Menu.Seleciona_UserControl(Of LayoutPrintSettingsControl)(UC_Impressao_Geral, UC_Impressao_Geral.TextBox_Nome)
@@ -987,10 +987,10 @@ Public Class PrintLayoutScreen
 
                     _Importado_S8 = True
                     Importou_Layout = True
-                    Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "O layout foi importado com mais 20mm de altura e largura. " & vbCrLf &
+                    Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "O layout foi importado com mais 20mm de altura e largura. " & vbCrLf &
                            " Você deve alterar os campos do layout de acordo e depois redimensionar os novamente o layout para o tamanho correto.")
                 Catch ex As Exception
-                    Exibir(Tela_Raiz, Tela_em_Si, "Erro", ex.Message)
+                    Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Erro", ex.Message)
                 End Try
             End If
         End With
@@ -1027,9 +1027,9 @@ Public Class PrintLayoutScreen
                     Controlador_Layout.Importa_Arquivo(d.FileName, Filtro)
                     Converte_Lista_Itens(False)
                     Importou_Layout = True
-                    Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "Arquivo importado com sucesso.")
+                    Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "Arquivo importado com sucesso.")
                 Catch ex As Exception
-                    Exibir(Tela_Raiz, Tela_em_Si, "Erro", ex.Message)
+                    Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Erro", ex.Message)
                 End Try
 
             End If

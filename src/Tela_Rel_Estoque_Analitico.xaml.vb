@@ -279,7 +279,7 @@ Partial Public Class Tela_Rel_Estoque_Analitico : Inherits JaltaRioTela_Acoplave
             End Select
 
             ' The last argument is the control focused when the dialog closes.
-            Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", Excecao_CampoObrigatorioBranco.Message, , , False, , Tamanhos_Dialogo_Modal.Pequeno, , Controle_Focu)
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", Excecao_CampoObrigatorioBranco.Message, , , False, , Tamanhos_Dialogo_Modal.Pequeno, , Controle_Focu)
 
         Catch Excecao_CampoIncorreto As Excecoes.Validacao.Campo_Incorreto
 
@@ -293,11 +293,11 @@ Partial Public Class Tela_Rel_Estoque_Analitico : Inherits JaltaRioTela_Acoplave
 
             End Select
 
-            Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", Excecao_CampoIncorreto.Message, , , False, , Tamanhos_Dialogo_Modal.Pequeno, , Controle_Focu)
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", Excecao_CampoIncorreto.Message, , , False, , Tamanhos_Dialogo_Modal.Pequeno, , Controle_Focu)
 
         Catch ex As Exception
 
-            Exibir(Tela_Raiz, Tela_Em_Si, "Erro", ex.Message, , , False, , Tamanhos_Dialogo_Modal.Pequeno, , Controle_Focu)
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Erro", ex.Message, , , False, , Tamanhos_Dialogo_Modal.Pequeno, , Controle_Focu)
 
         End Try
 

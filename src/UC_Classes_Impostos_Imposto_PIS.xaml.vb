@@ -1,7 +1,7 @@
 Imports S9_Classes
 Imports System.Windows.Controls
 Imports S9_Funcoes.Modulo_Animacoes
-Imports JaltaRio_Funcoes.Modulo_Animacoes
+Imports JaltaRio_Funcoes
 Imports S9_Recursos.Animacoes
 
 

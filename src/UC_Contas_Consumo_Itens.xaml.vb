@@ -241,7 +241,7 @@ Public Class UC_Contas_Consumo_Itens
 
         ' The dialog appears only when one of the catches set a message.
         If Mensagem <> "" Then
-            Exibir(Tela_Raiz_Itens, Tela_Em_Si_Itens, "Atenção", Mensagem, , , , , Tamanhos_Dialogo_Modal.Medio, , Campo_a_Receber_Foco)
+            Dialogo.Exibir(Tela_Raiz_Itens, Tela_Em_Si_Itens, "Atenção", Mensagem, , , , , Tamanhos_Dialogo_Modal.Medio, , Campo_a_Receber_Foco)
         End If
 
     End Sub

@@ -46,7 +46,7 @@ Public Class UC_Frete_Busca_Filtro_Transportadora
         Catch Ex As Exception
             ' Any failure while saving the filter list is shown to the user with focus returned to
             ' B_Gravar, and the panel stays as it is.
-            Exibir(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Erro", "Houve o erro abaixo ao gravar." & vbNewLine & vbNewLine & Ex.Message, , , , , , , B_Gravar)
+            Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Erro", "Houve o erro abaixo ao gravar." & vbNewLine & vbNewLine & Ex.Message, , , , , , , B_Gravar)
             Exit Sub
         End Try
 

@@ -44,7 +44,7 @@ Public Class UC_Transportadora_Cli_For
         ' IsChecked is nullable, so "= True" treats Nothing as unchecked. A code of 0 counts as
         ' not filled in.
         If Informar_Codigo.IsChecked = True AndAlso Codigo_Cli_For.Valor = 0 Then
-            Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", "O campo 'Código' deve ser preenchido.", , , , , , , Codigo_Cli_For)
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", "O campo 'Código' deve ser preenchido.", , , , , , , Codigo_Cli_For)
             Codigo_Cli_For.Mensagem_Erro = "O campo 'Código' deve ser preenchido."
             e.Ocorreu_Erro = True
             Exit Sub
@@ -58,7 +58,7 @@ Public Class UC_Transportadora_Cli_For
         Catch ex As Exception
             ErroGerado = ex
             e.Ocorreu_Erro = True
-            Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ErroGerado.Message, , , , , , , B_Gravar)
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ErroGerado.Message, , , , , , , B_Gravar)
             Exit Sub
         End Try
     End Sub
