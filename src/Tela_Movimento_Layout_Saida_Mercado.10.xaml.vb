@@ -1207,4 +1207,60 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
 #End Region
 
+#Region "Service order import as the sale screens do it"
+
+    ''' <summary>
+    ''' Refused offline, when the screen takes no services, on an effected sale or without the
+    ''' permission. The customer's Ordem pre-fills the order filter.
+    ''' </summary>
+    Private Sub Importar_Ordem_Servico_MouseUp() Handles Importar_Itens_OS.MouseUp
+        Dim Mensagem As String = Nothing
+        Dim Sem_Permissao As String = "O funcionário '" & Ambiente.Usuario_Atual.Instancia.Apelido & "' não tem permissão para importar ordem de serviço."
+        If Ambiente.Banco_Dados.Base_OffLine Then
+            Mensagem = "Não será possível importar uma ordem de serviço quando estiver em modo offline."
+        ElseIf Not Controlador_Movimento.Configuracoes_Movimento.PERMITIR_SERVICOS Then
+            Mensagem = "Essa tela está configurada para não aceitar serviços."
+        ElseIf Controlador_Movimento.Linha.Efetivado_Estoque OrElse Controlador_Movimento.Linha.Efetivado_Financeiro Then
+            Mensagem = "Esta saída já foi efetivada e não pode ser alterada."
+        ElseIf Not Controlador_Movimento.Permissoes_Movimento.VENDAS_PODE_IMPORTAR_OS(Sem_Permissao) Then
+            Mensagem = Sem_Permissao
+        End If
+        If Mensagem IsNot Nothing Then
+            Exibir_Dialogo("Atenção", Mensagem, Retorna_Objeto_Foco_Aba_Atual(), False, Nothing)
+            Exit Sub
+        End If
+
+        Dim Tela_OS = New ServiceOrderImportScreen(ServiceOrderImportScreen.Aberta_Por.Tela_Saida, Tela_Raiz, Tela_Em_Si, _UC_Movimento_Prod_Serv_Cabecalho.Busca_ProdServ)
+        Tela_OS.Controlador_OS.Controlador_Filtro.Detalhe_Cli_For.Valor_Salvar = Controlador_Movimento.Controlador_Cli_For.Linha.Ordem
+        AddHandler Tela_OS.Copiar_Detalhes_OS, Sub(Args As Copiar_Detalhes_OS_EventArgs) Importar_Ordem_Servico(Tela_OS, Args)
+    End Sub
+
+    ''' <summary>
+    ''' An order whose items were already imported is refused. The check and the import run on
+    ''' worker threads; the items that failed are then listed.
+    ''' </summary>
+    Private Async Sub Importar_Ordem_Servico(Tela_OS As ServiceOrderImportScreen, Args As Copiar_Detalhes_OS_EventArgs)
+        Dim Ordem_OS = Args.OS_Selecionada.Ordem
+        Dim Ja_Importada As Boolean = Await Task.Run(Function()
+                                                         Using Contexto As S9DbContext = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+                                                             Return Contexto.Set(Of Movimento_Ordem_Servico_Importada)().Any(Function(I) I.Ordem_Movimento_Ordem_Servico = Ordem_OS)
+                                                         End Using
+                                                     End Function)
+        If Ja_Importada Then
+            Exibir_Dialogo("Atenção", "Os itens dessa ordem de serviço já foram importados.", Retorna_Objeto_Foco_Aba_Atual(), False, Nothing)
+            Exit Sub
+        End If
+
+        Dim Erros As Dictionary(Of Movimento_Item, Exception) = Nothing
+        Await Task.Run(Sub() Erros = Controlador_Movimento.Importar_Itens_Ordem_Servico(Tela_OS.Controlador_OS))
+        Grava_Log_V2(Acao_INTERMEDIARIO.Outras_Funcionalidades, "Importou Ordem de Serviço Número: " & Args.OS_Selecionada.Numero, False, True)
+        If Erros IsNot Nothing AndAlso Erros.Count > 0 Then
+            UC_Movimento_Erro_Item_Nao_Importado.Exibir(Erros, Tela_Raiz, Tela_Em_Si, "Itens não importados", Retorna_Objeto_Foco_Aba_Atual())
+        Else
+            Retorna_Objeto_Foco_Aba_Atual().Focus()
+        End If
+    End Sub
+
+#End Region
+
 End Class
