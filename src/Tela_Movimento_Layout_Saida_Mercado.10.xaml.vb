@@ -1263,4 +1263,23 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
 #End Region
 
+#Region "Operation swap errors and industry components"
+
+    ''' <summary>
+    ''' Lists the errors that stopped the operation swap in a popup beside the swap button.
+    ''' </summary>
+    Protected Sub Exibir_Dialogo_Operacao(Foco As FrameworkElement, Erros As List(Of Classe_Movimento.Erro_Troca_Operacao), Optional Callback As JaltaRioControls.JaltaRioPopup.DepoisMostrar = Nothing)
+        Dim Tela_Erro As New TrocaOperacaoErroTela(Me, Erros)
+        Tela_Erro.Mostrar(Me, Button_Troca_Operacao, Callback)
+    End Sub
+
+    ''' <summary>
+    ''' The industry components launch screen carries the whole flow for this sale.
+    ''' </summary>
+    Private Async Sub Lancar_Componente_Industria_MouseUp() Handles Lancar_Componente_Industria.MouseUp
+        Await ComponentLaunchScreen.Processar_Componentes(Tela_Raiz, Tela_Em_Si, Controlador_Movimento)
+    End Sub
+
+#End Region
+
 End Class
