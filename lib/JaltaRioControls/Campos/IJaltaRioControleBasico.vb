@@ -3,4 +3,5 @@
 ''' (Objeto_Foco das telas): campos, botões e listas.
 ''' </summary>
 Public Interface IJaltaRioControleBasico
+    Inherits Objeto_IdealGUI
 End Interface
