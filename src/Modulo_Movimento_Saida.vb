@@ -209,4 +209,150 @@ Public Module Modulo_Movimento_Saida
 
     End Sub
 
+    ''' <summary>
+    ''' Shows the stock and financial effect tabs of the movement on the screen's panels. A screen
+    ''' without the service-only panels passes none, and then shows the stock panels for services too.
+    ''' </summary>
+    Public Sub Mostra_Oculta_Efetivacao(Tela As FrameworkElement, Controlador_Movimento As Classe_Movimento,
+                                        Conteudo_Estoque_Efetivado As FrameworkElement, Conteudo_Estoque_Nao_Efetivado As FrameworkElement, Conteudo_Estoque_Desefetivado As FrameworkElement,
+                                        Conteudo_Financ_Efetivado As FrameworkElement, Conteudo_Financ_Nao_Efetivado As FrameworkElement, Conteudo_Financ_Desefetivado As FrameworkElement,
+                                        Optional Conteudo_Somente_Servico_Efetivado As FrameworkElement = Nothing, Optional Conteudo_Somente_Servico_Desefetivado As FrameworkElement = Nothing)
+        ' Stock panels are chosen by the first matching rule: a technical-parts operation follows
+        ' its VEF status, then a defined expedition status, then a delivery-confirmed outgoing
+        ' delivery with no transport order, and only otherwise the plain posted or reversed flags.
+        If Controlador_Movimento.Linha.Tipo_Operacao = Ler_Codigo(Enumerador.Operacao_Saida.Peça_Técnica) Then
+            Select Case Controlador_Movimento.Linha.Situacao_VEF
+                Case Ler_Codigo(Enumerador.Movimento.Situacao_VEF.Aberto)
+                    Animar_Aba(Tela, "Exibir_Aba_VEF_Aberto", Conteudo_Estoque_Efetivado)
+                Case Ler_Codigo(Enumerador.Movimento.Situacao_VEF.Concluido)
+                    Animar_Aba(Tela, "Exibir_Aba_VEF_Concluido", Conteudo_Estoque_Efetivado)
+                Case Ler_Codigo(Enumerador.Movimento.Situacao_VEF.Cancelado)
+                    Animar_Aba(Tela, "Exibir_Aba_VEF_Cancelado", Conteudo_Estoque_Efetivado)
+            End Select
+            ' A movement counts as reversed only when both the posted and the reversed stock flags
+            ' are set. A reversed flag on an unposted movement is treated as not reversed.
+            If Controlador_Movimento.Linha.Desefetivado_Estoque = True AndAlso
+                Controlador_Movimento.Linha.Efetivado_Estoque = True Then
+                Animar_Aba(Tela, "Exibir_Aba_Desefetivacao", Conteudo_Estoque_Desefetivado)
+                Animar_Aba(Tela, "Ocultar_Aba_Efetivacao", Conteudo_Estoque_Nao_Efetivado)
+                Animar_Aba(Tela, "Ocultar_Aba_Efetivacao", Conteudo_Estoque_Efetivado)
+            End If
+        ElseIf Controlador_Movimento.Linha.Situacao_Expedicao <> Ler_Codigo(Enumerador.Movimento.Situacao_Expedicao.Nao_Definido) Then
+
+
+            Select Case Controlador_Movimento.Linha.Situacao_Expedicao
+                'Estoque
+                Case Ler_Codigo(Enumerador.Movimento.Situacao_Expedicao.ALiberar)
+                    Animar_Aba(Tela, "Exibir_Aba_Expedicao_Aberto", Conteudo_Estoque_Efetivado)
+                Case Ler_Codigo(Enumerador.Movimento.Situacao_Expedicao.Liberado)
+                    Animar_Aba(Tela, "Exibir_Aba_Expedicao_Conferido", Conteudo_Estoque_Efetivado)
+            End Select
+
+            If Controlador_Movimento.Linha.Desefetivado_Estoque = True AndAlso
+                Controlador_Movimento.Linha.Efetivado_Estoque = True Then
+                Animar_Aba(Tela, "Exibir_Aba_Desefetivacao", Conteudo_Estoque_Desefetivado)
+                Animar_Aba(Tela, "Ocultar_Aba_Efetivacao", Conteudo_Estoque_Nao_Efetivado)
+                Animar_Aba(Tela, "Ocultar_Aba_Efetivacao", Conteudo_Estoque_Efetivado)
+            End If
+
+        ElseIf Controlador_Movimento.Entrada_Saida_Enum = Enumerador.Movimento.Tipo_Movimento.Saida AndAlso
+            Controlador_Movimento.Controlador_Movimento_Entrega.Linha.Situacao <> "" AndAlso
+            Controlador_Movimento.Controlador_Operacoes.Linha.Momento_Efetiva_Estoque = Ler_Codigo(Enumerador.Operacao_Momento_Efetiva_Estoque.Confirmado_Entrega) AndAlso
+            Controlador_Movimento.Controlador_Movimento_Entrega.Linha.Ordem_Transporte = 0 Then
+
+            Select Case Controlador_Movimento.Controlador_Movimento_Entrega.Linha.Situacao
+
+                Case Ler_Codigo(Enumerador.Situacao_Entrega.Aberto)
+                    Animar_Aba(Tela, "Exibir_Aba_Expedicao_Aberto", Conteudo_Estoque_Efetivado)
+                ' Changed and completed deliveries both show the completed expedition panel.
+                Case Ler_Codigo(Enumerador.Situacao_Entrega.Alterado), Ler_Codigo(Enumerador.Situacao_Entrega.Concluido)
+                    Animar_Aba(Tela, "Exibir_Aba_Expedicao_Conferido", Conteudo_Estoque_Efetivado)
+            End Select
+
+            If Controlador_Movimento.Linha.Desefetivado_Estoque = True AndAlso
+            Controlador_Movimento.Linha.Efetivado_Estoque = True Then
+                Animar_Aba(Tela, "Exibir_Aba_Desefetivacao", Conteudo_Estoque_Desefetivado)
+                Animar_Aba(Tela, "Ocultar_Aba_Efetivacao", Conteudo_Estoque_Nao_Efetivado)
+                Animar_Aba(Tela, "Ocultar_Aba_Efetivacao", Conteudo_Estoque_Efetivado)
+            End If
+
+        Else
+            If Controlador_Movimento.Linha.Efetivado_Estoque = True AndAlso
+                Controlador_Movimento.Linha.Desefetivado_Estoque = False Then
+
+
+                ' Services-only needs at least one service, and every non-deleted item must be a
+                ' service. For example, 3 services out of 3 items gives the services panel, and 3
+                ' out of 4 gives the stock panel. An empty item list always gets the stock panel.
+                If Conteudo_Somente_Servico_Efetivado IsNot Nothing AndAlso Controlador_Movimento.Controlador_Itens.Lista_Servicos_Sem_Excluidos.Count > 0 AndAlso
+                    Controlador_Movimento.Controlador_Itens.Lista_Servicos_Sem_Excluidos.Count = Controlador_Movimento.Controlador_Itens.Lista_Sem_Excluidos.Count Then
+
+                    Animar_Aba(Tela, "Exibir_Aba_Efetivacao", Conteudo_Somente_Servico_Efetivado)
+                    Animar_Aba(Tela, "Ocultar_Aba_Efetivacao", Conteudo_Estoque_Efetivado)
+                Else
+
+                    Animar_Aba(Tela, "Exibir_Aba_Efetivacao", Conteudo_Estoque_Efetivado)
+                    Animar_Aba(Tela, "Ocultar_Aba_Efetivacao", Conteudo_Somente_Servico_Efetivado)
+
+                End If
+                Animar_Aba(Tela, "Ocultar_Aba_Efetivacao", Conteudo_Estoque_Nao_Efetivado)
+                Animar_Aba(Tela, "Ocultar_Aba_Efetivacao", Conteudo_Estoque_Desefetivado)
+            ElseIf (Controlador_Movimento.Linha.Desefetivado_Estoque = True AndAlso
+                Controlador_Movimento.Linha.Efetivado_Estoque = True) Then
+
+
+                If Conteudo_Somente_Servico_Efetivado IsNot Nothing AndAlso Controlador_Movimento.Controlador_Itens.Lista_Servicos_Sem_Excluidos.Count > 0 AndAlso
+                    Controlador_Movimento.Controlador_Itens.Lista_Servicos_Sem_Excluidos.Count = Controlador_Movimento.Controlador_Itens.Lista_Sem_Excluidos.Count Then
+
+                    Animar_Aba(Tela, "Exibir_Aba_Desefetivacao", Conteudo_Somente_Servico_Desefetivado)
+                    Animar_Aba(Tela, "Ocultar_Aba_Efetivacao", Conteudo_Estoque_Desefetivado)
+                Else
+
+                    Animar_Aba(Tela, "Exibir_Aba_Desefetivacao", Conteudo_Estoque_Desefetivado)
+                    Animar_Aba(Tela, "Ocultar_Aba_Efetivacao", Conteudo_Somente_Servico_Desefetivado)
+
+                End If
+
+                Animar_Aba(Tela, "Ocultar_Aba_Efetivacao", Conteudo_Estoque_Nao_Efetivado)
+                Animar_Aba(Tela, "Ocultar_Aba_Efetivacao", Conteudo_Estoque_Efetivado)
+
+            Else
+                Animar_Aba(Tela, "Ocultar_Aba_Efetivacao", Conteudo_Estoque_Nao_Efetivado)
+                Animar_Aba(Tela, "Ocultar_Aba_Efetivacao", Conteudo_Estoque_Desefetivado)
+                Animar_Aba(Tela, "Ocultar_Aba_Efetivacao", Conteudo_Estoque_Efetivado)
+            End If
+        End If
+
+
+        ' The payment panels are decided separately from the stock panels, with the same rule:
+        ' reversed means both flags are set.
+        If Controlador_Movimento.Linha.Efetivado_Financeiro = True AndAlso
+            Controlador_Movimento.Linha.Desefetivado_Financeiro = False Then
+            Animar_Aba(Tela, "Exibir_Aba_Efetivacao", Conteudo_Financ_Efetivado)
+            Animar_Aba(Tela, "Ocultar_Aba_Efetivacao", Conteudo_Financ_Nao_Efetivado)
+            Animar_Aba(Tela, "Ocultar_Aba_Efetivacao", Conteudo_Financ_Desefetivado)
+        ElseIf Controlador_Movimento.Linha.Desefetivado_Financeiro = True AndAlso
+            Controlador_Movimento.Linha.Efetivado_Financeiro = True Then
+            Animar_Aba(Tela, "Exibir_Aba_Desefetivacao", Conteudo_Financ_Desefetivado)
+            Animar_Aba(Tela, "Ocultar_Aba_Efetivacao", Conteudo_Financ_Nao_Efetivado)
+            Animar_Aba(Tela, "Ocultar_Aba_Efetivacao", Conteudo_Financ_Efetivado)
+        Else
+            Animar_Aba(Tela, "Ocultar_Aba_Efetivacao", Conteudo_Financ_Nao_Efetivado)
+            Animar_Aba(Tela, "Ocultar_Aba_Efetivacao", Conteudo_Financ_Desefetivado)
+            Animar_Aba(Tela, "Ocultar_Aba_Efetivacao", Conteudo_Financ_Efetivado)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Runs the screen's storyboard of that key on the tab; a missing tab is left alone.
+    ''' </summary>
+    Private Sub Animar_Aba(Tela As FrameworkElement, Chave As String, Alvo As FrameworkElement)
+        If Alvo Is Nothing Then Exit Sub
+        Dim storyBoard As Animation.Storyboard = Tela.FindResource(Chave)
+        For Each Timeline As Animation.Timeline In storyBoard.Children
+            Animation.Storyboard.SetTarget(Timeline, Alvo)
+        Next
+        storyBoard.Begin()
+    End Sub
+
 End Module

@@ -1001,6 +1001,14 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     End Sub
 
     ''' <summary>
+    ''' This layout has no service-only panels, so its stock panels show services too.
+    ''' </summary>
+    Public Sub Mostra_Oculta_Efetivacao()
+        Modulo_Movimento_Saida.Mostra_Oculta_Efetivacao(Me, Controlador_Movimento, Conteudo_Estoque_Efetivado, Conteudo_Estoque_Nao_Efetivado, Conteudo_Estoque_Desefetivado,
+                                                        Conteudo_Financ_Efetivado, Conteudo_Financ_Nao_Efetivado, Conteudo_Financ_Desefetivado)
+    End Sub
+
+    ''' <summary>
     ''' Runs the screen's Ocultar_Aba_Efetivacao storyboard on the given effect tab.
     ''' </summary>
     Private Sub Ocultar_Aba_Efetivacao(Alvo As FrameworkElement)
