@@ -74,6 +74,41 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The NFC-e distribution exports work as the NFC-e support export above; the cancellation one
+    ''' is refused offline, as for the NF-e.
+    ''' </summary>
+    Private Sub B_NFCe_Exportar_XML_Distribuicao_MouseUp() Handles B_NFCe_Exportar_XML_Distribuicao.MouseUp
+        Exportar_XML_NFCe(Tipo_XML.XML_Distribuicao)
+    End Sub
+
+    Private Sub B_NFCe_Exportar_XML_Distribuicao_Cancelamento_MouseUp() Handles B_NFCe_Exportar_XML_Distribuicao_Cancelamento.MouseUp
+        If Controlador_Movimento.Linha.Ordem <> 0 AndAlso Ambiente.Banco_Dados.Base_OffLine Then
+            Exibir_Dialogo("Atenção", "Não será possível exportar o XML de uma NFC-e cancelada quando estiver em modo offline.", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
+            Exit Sub
+        End If
+        Exportar_XML_NFCe(Tipo_XML.XML_Distribuicao_Cancelamento)
+    End Sub
+
+    Private Sub Exportar_XML_NFCe(Tipo As Tipo_XML)
+        If Controlador_Movimento.Linha.Ordem = 0 Then
+            Exibir_Dialogo("Atenção", "Encontre ou grave uma " & Controlador_Movimento.Entrada_Saida & ".", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
+            Exit Sub
+        End If
+        Try
+            Dim M_NFe As New Classe_Movimento_NFe(Controlador_Movimento, Identificacao_Documento.NFCe)
+            Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
+            If Controlador_Movimento.Controlador_Documentos_Fiscais.Tem_Documento("65") Then
+                M_NFe.Exporta_XML(Tipo)
+                Exibir_Dialogo("Atenção", "Arquivo Exportado", Nothing, False, Nothing)
+            Else
+                Exibir_Dialogo("Atenção", "NFCe não emitida.", Nothing, False, Nothing)
+            End If
+        Catch ex As Exception
+            Exibir_Dialogo("Atenção", ex.Message, Nothing, False, Nothing)
+        End Try
+    End Sub
+
     Private Sub B_NFe_Exportar_XML_Suporte_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_NFe_Exportar_XML_Suporte.MouseUp
         If Controlador_Movimento.Linha.Ordem = 0 Then
             Exibir_Dialogo("Atenção", "Encontre ou grave uma " & Controlador_Movimento.Entrada_Saida & ".", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
