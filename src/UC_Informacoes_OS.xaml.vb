@@ -13,7 +13,7 @@ Public Class UC_Informacoes_OS
             ' control sits inside a Tela_Informacoes, each read searches the visual tree again.
             Static p_tela_pai As Tela_Informacoes = Nothing
             If p_tela_pai Is Nothing Then
-                p_tela_pai = Me.Localiza_Visual_Parent(Of Tela_Informacoes)(Nothing)
+                p_tela_pai = Localiza_Visual_Parent(Of Tela_Informacoes)(Me, Nothing)
             End If
             Return p_tela_pai
         End Get
