@@ -245,7 +245,7 @@ Partial Public Class AccountsSearchScreen
 
     End Sub
 
-    Private Sub Tela_Cli_For_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
+    Private Sub Tela_Cli_For_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles Me.KeyDown
 
         ' Listed keys are marked handled even when their button is disabled, so the key is
         ' swallowed. Case Else clears the flag, so other keys keep routing.

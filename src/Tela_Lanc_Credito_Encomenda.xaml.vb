@@ -33,7 +33,7 @@ Partial Public Class Tela_Lanc_Credito_Encomenda
 		Modulo_Animacoes.Ocultar_Tela(Me, 300, 0, True, Nothing, False, Nothing)
 	End Sub
 
-	Private Sub Tela_Lanc_Credito_Ordem_Servico_PreviewKeyDown(sender As System.Object, e As System.Windows.Input.KeyEventArgs)
+	Private Sub Tela_Lanc_Credito_Ordem_Servico_PreviewKeyDown(sender As System.Object, e As System.Windows.Input.KeyEventArgs) Handles Me.PreviewKeyDown
 
 		Select Case e.Key
 
