@@ -41,7 +41,7 @@ Public Class UC_Informacoes_Historico_Cobranca_Historico
         ' Adicione quaisquer inicializações após a chamada de InitializeComponent().
         If Not Borda_Fundo_Modulo = Nothing Then
             Dim Estilo_Borda = Dicionario_Recursos("/S9_Recursos;component/Bordas_Shapes.xaml",
-                                                   Ex_Enumeradores.Ler_Nome(Borda_Fundo_Modulo))
+                                                   JaltaRio_Funcoes.Ex_Enumeradores.Ler_Nome(Borda_Fundo_Modulo))
 
             If Estilo_Borda IsNot Nothing Then
                 Me.Borda_Externa.Style = Estilo_Borda

@@ -273,7 +273,7 @@ Partial Public Class UC_Remarcacao_Preco_Filtros
         Me._Pesquisa_Prod_Serv.UC_Botoes_Adicionais.Visibility = Visibility.Collapsed
         ' Only Controlador_Filtro is cleared. The advanced filter is set field by field below.
         Me._Pesquisa_Prod_Serv.Controlador.Controlador_Filtro.Limpar_Propriedades()
-        Me._Pesquisa_Prod_Serv.Controlador.Controlador_Filtro_Busca_Avancada.Tipo_Prod_Serv = Ex_Enumeradores.Ler_Codigo(Classe_ProdServ_Filtros_Avancados.Tipo_Item.Produto)
+        Me._Pesquisa_Prod_Serv.Controlador.Controlador_Filtro_Busca_Avancada.Tipo_Prod_Serv = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Classe_ProdServ_Filtros_Avancados.Tipo_Item.Produto)
         ' The cast assumes UserControl_Filtro is a UC_ProdServ_Busca_Avancada_Filtro_Consulta_2.
         ' Any other type throws InvalidCastException. Disabling Tipo_Item keeps the user from
         ' leaving the Produto type set above.
