@@ -13,9 +13,6 @@ Public Class Verificacao_Licenca
     ''' <summary>Days before the Corporate licence expires from which the warning is shown.</summary>
     Private Const Dias_Aviso_Expirar As Integer = 15
 
-    ''' <summary>Whether the per-branch release check is in the build (see step 4).</summary>
-    Private Const Liberacao_Por_Filial_Verificavel As Boolean = False
-
     ''' <summary>Runs the checks; False: the program may not go on.</summary>
     Public Shared Function Verificar(Menu As JaltaRioMenu_Principal) As Boolean
         Dim Fiscal = Ambiente.Fiscal.Geral.Executando_Fiscal
@@ -49,10 +46,8 @@ Public Class Verificacao_Licenca
             Aviso.ShowDialog()
         End If
 
-        ' 4. Per-branch release: Classe_Liberacao_Sistema_Por_Filial.Validar_Liberacao_Por_Filial(Menu, Menu.Escritorio)
-        ' goes here when it and its screen (Tela_Liberacao_Por_Filial) are in the build. Until then the branch's release
-        ' cannot be checked, so the program does not go on past this point.
-        If Not Liberacao_Por_Filial_Verificavel Then Return False
+        ' 4. Per-branch release: a branch without a valid release opens its release screen; not released, the program closes.
+        If Not Classe_Liberacao_Sistema_Por_Filial.Validar_Liberacao_Por_Filial(Menu, Menu.Escritorio) Then Return False
 
         ' 5. Active users: with the licence's users all connected elsewhere, the list of them is shown (where they can
         ' be disconnected); still full after it, the program closes. Then this computer's session is written.

@@ -43,6 +43,9 @@ Public Class Dialogo
 
     Public Property Parametros_Adicionais As Object
 
+    ''' <summary>Whether the dialogs play the warning sound when they show an error or an alert.</summary>
+    Public Shared Property Tocar As Boolean = True
+
     Public ReadOnly Property Texto As String
     Public ReadOnly Property Titulo_Dialogo As String
     Public ReadOnly Property Textos_Botoes As New List(Of String)
@@ -179,7 +182,7 @@ Public Class Dialogo
                Fundo, Verdadeiro(B_Fechar_Titulo), Com_Erro,
                If(TypeOf Icone Is [Enum], Icone.ToString(), If(Com_Erro, Icones.Erro.ToString(), "")))
 
-        If Com_Erro Then System.Media.SystemSounds.Beep.Play()
+        If Com_Erro AndAlso Tocar Then System.Media.SystemSounds.Beep.Play()
         Exibir()
     End Sub
 
