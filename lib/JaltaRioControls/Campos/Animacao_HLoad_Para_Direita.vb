@@ -45,12 +45,19 @@ Public Class Animacao_HLoad_Para_Direita
         Next
     End Sub
 
+    ''' <summary>Where the items start from, in pixels along X (negative: from the left).</summary>
+    Protected Overridable ReadOnly Property Deslocamento As Double
+        Get
+            Return -40
+        End Get
+    End Property
+
     Private Sub Deslizar(sender As Object, e As RoutedEventArgs)
         Dim Elemento As FrameworkElement = CType(sender, FrameworkElement)
         RemoveHandler Elemento.Loaded, AddressOf Deslizar
         Dim Mover As New TranslateTransform()
         Elemento.RenderTransform = Mover
-        Mover.BeginAnimation(TranslateTransform.XProperty, New DoubleAnimation(-40, 0, TimeSpan.FromMilliseconds(250)))
+        Mover.BeginAnimation(TranslateTransform.XProperty, New DoubleAnimation(Deslocamento, 0, TimeSpan.FromMilliseconds(250)))
         Elemento.BeginAnimation(OpacityProperty, New DoubleAnimation(0, 1, TimeSpan.FromMilliseconds(250)))
     End Sub
 
