@@ -9,8 +9,10 @@ Imports System.Windows.Controls
 ''' </summary>
 Public Module Extensoes_Opacidade
 
-    Public Sub Exibir(Elemento As UIElement, Optional Tempo As Integer = 200, Optional Atraso As Integer = 0, Optional callback As Opacidade_CallBack = Nothing, Optional Alterar_Visibilidade As Boolean = True)
-        Opacidade.Animar_Opacidade(Elemento, -1, 1, Tempo, Atraso, callback, Alterar_Visibilidade)
+    ' Tempo is Double here so that a Decimal time given for a ContentControl widens to this one and binds,
+    ' while an Integer time still goes to the more specific overloads below.
+    Public Sub Exibir(Elemento As UIElement, Optional Tempo As Double = 200, Optional Atraso As Integer = 0, Optional callback As Opacidade_CallBack = Nothing, Optional Alterar_Visibilidade As Boolean = True)
+        Opacidade.Animar_Opacidade(Elemento, -1, 1, CInt(Tempo), Atraso, callback, Alterar_Visibilidade)
     End Sub
 
     Public Sub Ocultar(Elemento As UIElement, Optional Tempo As Integer = 200, Optional Atraso As Integer = 0, Optional callback As Opacidade_CallBack = Nothing, Optional Alterar_Visibilidade As Boolean = True)

@@ -12,7 +12,7 @@ Public Module Dialogo_Aguardar
 
     Public Sub Ocultar_Aguarde()
         If _Espera Is Nothing Then Exit Sub
-        _Espera.Ocultar()
+        _Espera.Ocultar(300)
         _Espera = Nothing
     End Sub
 

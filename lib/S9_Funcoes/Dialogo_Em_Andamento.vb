@@ -9,7 +9,7 @@ Public Class Dialogo_Em_Andamento
     End Sub
 
     ''' <summary>Shows a new overlay over Tela_Raiz with Tela_Em_Si disabled.</summary>
-    Public Shared Function Exibir(Tela_Raiz As Windows.UIElement, Tela_Em_Si As Windows.UIElement) As Dialogo_Em_Andamento
+    Public Shared Shadows Function Exibir(Tela_Raiz As Windows.UIElement, Tela_Em_Si As Windows.UIElement) As Dialogo_Em_Andamento
         Dim Andamento As New Dialogo_Em_Andamento
         Modulo_Animacoes.Exibir_Tela(Andamento, Tela_Raiz, Tela_Em_Si, True, 200, 0, False)
         Return Andamento

@@ -140,8 +140,37 @@ Public Class Espera_Circular
         Modulo_Animacoes.Exibir_Sobre(Me, Dono)
     End Sub
 
+    Private Shared _Atual As Espera_Circular
+
+    ''' <summary>Shows the screen's wait overlay over Tela_Raiz with Tela_Em_Si disabled (one at a time: a previous one leaves);
+    ''' Mensagem_Esperar sets its message and the shared Ocultar takes it away.</summary>
+    Public Shared Function Exibir(Tela_Raiz As UIElement, Optional Tela_Em_Si As UIElement = Nothing) As Espera_Circular
+        Ocultar()
+        _Atual = Modulo_Animacoes.Exibir_Espera("Aguarde...", Tela_Raiz, Tela_Em_Si)
+        _Atual._Ativo = True
+        Return _Atual
+    End Function
+
+    ''' <summary>Message of the overlay shown by the shared Exibir.</summary>
+    Public Shared Property Mensagem_Esperar As String
+        Get
+            Return If(_Atual Is Nothing, "", _Atual.Mensagem.Text)
+        End Get
+        Set(value As String)
+            If _Atual IsNot Nothing Then _Atual.Mensagem.Text = If(value, "")
+        End Set
+    End Property
+
+    ''' <summary>Takes away the overlay shown by the shared Exibir, if any.</summary>
+    Public Shared Sub Ocultar()
+        If _Atual Is Nothing Then Exit Sub
+        Dim Espera As Espera_Circular = _Atual
+        _Atual = Nothing
+        Espera.Ocultar(300)
+    End Sub
+
     ''' <summary>Fades the overlay out, takes it out of the screen and enables the screen again.</summary>
-    Public Sub Ocultar(Optional Tempo As Integer = 300, Optional Atraso As Integer = 0,
+    Public Sub Ocultar(Tempo As Integer, Optional Atraso As Integer = 0,
                        Optional CallBack As Opacidade_CallBack = Nothing, Optional Habilitar As Boolean = True)
         _Ativo = False
         Parar()
