@@ -158,6 +158,25 @@ Public Module Funcoes
 
 #End Region
 
+    ''' <summary>Lists read from the database for the screens' combos.</summary>
+    Public Class Dados
+
+        ''' <summary>
+        ''' The price tables the employee may use (his rows of View_Funcionarios_Tab_Bloqueadas_Tabelas_Preco that are
+        ''' not blocked, inactive ones only with Incluir_Inativas), by order. Local names where the list is used; the
+        ''' rows hold no place of use, so each place gets every table released to the employee.
+        ''' </summary>
+        Public Shared Function Retorna_Tabelas_Preco_Liberadas(Ordem_Funcionario As Integer, Local As S9_Ambiente.Enumerador.Local_Tabela_Preco,
+                                                               Incluir_Inativas As Boolean) As List(Of S9_Classe_Dados.View_Funcionarios_Tab_Bloqueadas_Tabelas_Preco)
+            Using Contexto As S9_Classe_Dados.S9DbContext = S9_Classe_Dados.S9DbContext.Conectar_S9_Real()
+                Return Contexto.Set(Of S9_Classe_Dados.View_Funcionarios_Tab_Bloqueadas_Tabelas_Preco)().
+                    Where(Function(T) T.Ordem_Funcionario = Ordem_Funcionario AndAlso T.Ordem > 0 AndAlso (Incluir_Inativas OrElse Not T.Inativo)).
+                    OrderBy(Function(T) T.Ordem).ToList()
+            End Using
+        End Function
+
+    End Class
+
     ''' <summary>Menu helpers.</summary>
     Public Class Menus
         ''' <summary>Name of the menu item a click came from (the item itself or the one holding the clicked part).</summary>
