@@ -295,7 +295,7 @@ Partial Public Class Tela_Rel_Comissoes_Por_Venda
                                                                                                                               ' the search ends, focus goes to Text_Comissionado.
                                                                                                                               _Pesquisa_Cli_For.Abrir_Selecao(Tela_Raiz, Tela_Em_Si, Data_Inicio, Margin:=New Thickness(30, 50, 30, 50), Entidade_Foco:=Text_Comissionado, Destacar_Elemento_Pesquisa:=False, Habilitar_Seta_Baixo:=True, Fechar_Filtro:=True, Selecionar_Primeiro_Item_Lista:=True)
 
-                                                                                                                              Modulo_Animacoes.Exibir(_Pesquisa_Cli_For, Tempo)
+                                                                                                                              Extensoes_Opacidade.Exibir(_Pesquisa_Cli_For, Tempo)
 
                                                                                                                               'Liberar a Largura Máxima do Formulário Busca quando este atingir a Largura Mínima definida
                                                                                                                               Me.Width = Me._Pesquisa_Cli_For.MinWidth
@@ -396,7 +396,7 @@ Partial Public Class Tela_Rel_Comissoes_Por_Venda
                                                                                                                                   ' Cli_For search. Focus returns to Text_Vendedor.
                                                                                                                                   _Pesquisa_Funcionarios.Abrir_Selecao(Tela_Raiz, Tela_Em_Si, Data_Inicio, Margin:=New Thickness(10, 50, 10, 50), Entidade_Foco:=Text_Vendedor, Destacar_Elemento_Pesquisa:=False, Habilitar_Seta_Baixo:=True, Fechar_Filtro:=True, Selecionar_Primeiro_Item_Lista:=True)
 
-                                                                                                                                  Modulo_Animacoes.Exibir(_Pesquisa_Funcionarios, Tempo)
+                                                                                                                                  Extensoes_Opacidade.Exibir(_Pesquisa_Funcionarios, Tempo)
 
                                                                                                                                   'Liberar a Largura Máxima do Formulário Busca quando este atingir a Largura Mínima definida
                                                                                                                                   Me.Width = Me._Pesquisa_Funcionarios.MinWidth

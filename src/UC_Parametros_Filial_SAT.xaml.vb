@@ -54,7 +54,7 @@ Public Class UC_Parametros_Filial_SAT
     Private Sub Associar_Assinatura()
         Dim Retorno As New SAT_Retorno_Associar_Assinatura
         Try
-            Dim CNPJ_Software_House As String = Ambiente.SAT.CNPJ_Desenvolvedor & Somente_Numeros(Ambiente.Filial_Atual.Instancia.CNPJ)
+            Dim CNPJ_Software_House As String = Ambiente.SAT.CNPJ_Desenvolvedor & Extensoes_String.Somente_Numeros(Ambiente.Filial_Atual.Instancia.CNPJ)
             Dim Dispositivo As New Dispositivo_SAT
             If IsNothing(Dispositivo.Controlador_Parametros_SAT) Then
                 Throw New Exception("Configure um dispositivo S@T em Movimento / S@T / Parâmetros S@T.")
