@@ -323,6 +323,15 @@ Public Class JaltaRioTela_Acoplavel
         RaiseEvent Concluiu_Fechar(Me, New RoutedEventArgs(Nothing, Me))
     End Sub
 
+    ''' <summary>Closes the screen; Perguntar: as its header's close button does, so Antes_Fechar may cancel.</summary>
+    Public Sub Fechar(Perguntar As Boolean)
+        If Perguntar Then
+            Solicitar_Fechamento()
+        Else
+            Fechar()
+        End If
+    End Sub
+
     ''' <summary>Asks the screen to close as its header's close button does: Antes_Fechar may cancel.</summary>
     Friend Sub Solicitar_Fechamento()
         Dim Cabecalho = Localiza_Cabecalho(Me)
