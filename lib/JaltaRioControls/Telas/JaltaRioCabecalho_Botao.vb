@@ -4,11 +4,8 @@ Public Class JaltaRioCabecalho_Botao
 
     Protected Overrides Sub OnClick()
         MyBase.OnClick()
-        Dim Elemento As DependencyObject = Me
-        Do
-            Elemento = If(VisualTreeHelper.GetParent(Elemento), LogicalTreeHelper.GetParent(Elemento))
-        Loop Until Elemento Is Nothing OrElse TypeOf Elemento Is JaltaRioCabecalho
-        If Elemento IsNot Nothing Then DirectCast(Elemento, JaltaRioCabecalho).Fechar()
+        Dim Cabecalho = JaltaRio_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of JaltaRioCabecalho)(Me)
+        If Cabecalho IsNot Nothing Then Cabecalho.Fechar()
     End Sub
 
 End Class
