@@ -36,12 +36,12 @@ Public Class Funcionarios_Conf
         End Set
     End Property
 
-    Private _ID As Integer
-    Public Property ID As Integer
+    Private _ID As String
+    Public Property ID As String
         Get
             Return _ID
         End Get
-        Set(value As Integer)
+        Set(value As String)
             SetProperty(_ID, value)
         End Set
     End Property
@@ -76,13 +76,46 @@ Public Class Funcionarios_Conf
         End Set
     End Property
 
-    Private _Valor_Boolean As Decimal
-    Public Property Valor_Boolean As Decimal
+    Private _Valor_Boolean As Boolean
+    Public Property Valor_Boolean As Boolean
         Get
             Return _Valor_Boolean
         End Get
-        Set(value As Decimal)
+        Set(value As Boolean)
             SetProperty(_Valor_Boolean, value)
+        End Set
+    End Property
+
+    ''' <summary>The employee the permission belongs to.</summary>
+    Private _Ordem_Funcionario As Integer
+    Public Property Ordem_Funcionario As Integer
+        Get
+            Return _Ordem_Funcionario
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Funcionario, value)
+        End Set
+    End Property
+
+    ''' <summary>The text value of a permission that holds one.</summary>
+    Private _Valor As String
+    Public Property Valor As String
+        Get
+            Return _Valor
+        End Get
+        Set(value As String)
+            SetProperty(_Valor, value)
+        End Set
+    End Property
+
+    ''' <summary>The money value of a permission that holds one (a limit).</summary>
+    Private _Valor_Money As Decimal
+    Public Property Valor_Money As Decimal
+        Get
+            Return _Valor_Money
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Valor_Money, value)
         End Set
     End Property
 
