@@ -46,4 +46,15 @@ Public Class Classe_Imposto
         End Set
     End Property
 
+    ''' <summary>"S" for the classes of exits (sales), "E" for those of entries (purchases).</summary>
+    Private _Tipo_Operacao As String
+    Public Property Tipo_Operacao As String
+        Get
+            Return _Tipo_Operacao
+        End Get
+        Set(value As String)
+            SetProperty(_Tipo_Operacao, value)
+        End Set
+    End Property
+
 End Class

@@ -1,0 +1,104 @@
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports S9_Excecao.Excecoes.Validacao
+Imports Xunit
+
+Public Class Classe_Imposto_Testes
+
+    Private Shared Function Operacao_Valida() As View_Classe_Imposto_Operacao
+        Return New View_Classe_Imposto_Operacao With {.Ordem = 5, .Ordem_Operacao = 3, .Codigo_Operacao = "001", .Ordem_CFOP_Prod_NF = 12,
+                                                      .Estados = "SP;RJ", .ICMS_CST_CSOSN = "00", .PIS_COFINS_CST = "01"}
+    End Function
+
+    Private Shared Function Campo_Em_Falta(Controlador As Classe_Classe_Imposto_Operacao, Parte As Classe_Classe_Imposto_Operacao.Parte_Validacao) As String
+        Return Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Controlador.Valida_Linha(Parte)).Nome_Campo
+    End Function
+
+    <Fact>
+    Public Sub Validacao_Da_Operacao_Nomeia_O_Campo_Da_Tela()
+        Dim Controlador As New Classe_Classe_Imposto_Operacao
+        Controlador.Iniciar_Classe(1)
+        Dim Linha = Operacao_Valida()
+        Controlador.Linha = Linha
+        Controlador.Valida_Linha(Classe_Classe_Imposto_Operacao.Parte_Validacao.Tudo)
+
+        Linha.Estados = ""
+        Assert.Equal("Estados", Campo_Em_Falta(Controlador, Classe_Classe_Imposto_Operacao.Parte_Validacao.Geral))
+        Linha.Estados = "RJ"
+        Linha.Ordem_CFOP_Prod_NF = 0
+        Assert.Equal("Nome CFOP", Campo_Em_Falta(Controlador, Classe_Classe_Imposto_Operacao.Parte_Validacao.Geral))
+        Linha.Ordem_CFOP_Serv_NF = 20
+        ' With only a service CFOP the product taxes are not asked for, the service ones are.
+        Linha.ICMS_CST_CSOSN = ""
+        Controlador.Valida_Linha(Classe_Classe_Imposto_Operacao.Parte_Validacao.Imposto_ICMS)
+        Assert.Equal("PIS COFINS CST Servico", Campo_Em_Falta(Controlador, Classe_Classe_Imposto_Operacao.Parte_Validacao.Imposto_PIS_COFINS_Servico))
+        Linha.Ordem_CFOP_Prod_NF = 12
+        Assert.Equal("CST|CSOSN", Campo_Em_Falta(Controlador, Classe_Classe_Imposto_Operacao.Parte_Validacao.Imposto_ICMS))
+        Linha.ICMS_CST_CSOSN = "20"
+        Linha.ICMS_Norm_Percentual_Desoneracao = 5
+        Assert.Equal("Motivo Desoneração", Campo_Em_Falta(Controlador, Classe_Classe_Imposto_Operacao.Parte_Validacao.Imposto_ICMS))
+        Linha.Ordem_Operacao = 0
+        Assert.Equal("Operação", Campo_Em_Falta(Controlador, Classe_Classe_Imposto_Operacao.Parte_Validacao.Tudo))
+    End Sub
+
+    <Fact>
+    Public Sub Mesma_Operacao_Nao_Repete_Estado_Na_Classe()
+        Dim Controlador As New Classe_Classe_Imposto_Operacao
+        Controlador.Iniciar_Classe(1)
+        Dim Existente As New View_Classe_Imposto_Operacao With {.Ordem = 9, .Ordem_Operacao = 3, .Codigo_Operacao = "001", .Estados = "MG;RJ"}
+        Dim Outra_Operacao As New View_Classe_Imposto_Operacao With {.Ordem = 10, .Ordem_Operacao = 4, .Estados = "SP"}
+        Controlador.Lista.Add(Existente)
+        Controlador.Lista.Add(Outra_Operacao)
+        Controlador.Linha = Operacao_Valida()
+
+        Dim Erro = Assert.Throws(Of Valor_Ja_Usado_No_Registro)(Sub() Controlador.Valida_Linha(Classe_Classe_Imposto_Operacao.Parte_Validacao.Geral))
+        Assert.Same(Existente, Erro.Objeto_Anterior)
+
+        Controlador.Linha.Estados = "SP"
+        Controlador.Valida_Linha(Classe_Classe_Imposto_Operacao.Parte_Validacao.Geral)
+    End Sub
+
+    <Fact>
+    Public Sub Estados_Marcados_Ficam_Na_Ordem_Da_Tela()
+        Dim Controlador As New Classe_Classe_Imposto_Operacao
+        Controlador.Linha = New View_Classe_Imposto_Operacao With {.Estados = "SP"}
+        Controlador.UF_AC = True
+        Controlador.UF_EX = True
+        Controlador.UF_SP = False
+        Assert.Equal("AC;EX", Controlador.Linha.Estados)
+        Assert.True(Controlador.UF_AC)
+        Assert.False(Controlador.UF_SP)
+    End Sub
+
+    <Fact>
+    Public Sub Simulador_Calcula_Os_Impostos_Da_Operacao()
+        Dim Controlador As New Classe_Classe_Imposto_Operacao
+        Controlador.Linha = New View_Classe_Imposto_Operacao With {
+            .ICMS_Calcula_Norm = 1, .ICMS_Percentual_Norm = 18, .ICMS_Norm_Percentual_Base_Reduzida = 10,
+            .IPI_Calcula = 1, .IPI_Percentual = 10,
+            .ICMS_Calcula_Subst = True, .ICMS_Subst_Percentual_MVA = 40, .ICMS_Subst_Percentual_ICMS = 18,
+            .PIS_Percentual_Norm = 1.65D, .COFINS_Percentual_Norm = 7.6D}
+        Dim Simulador = Controlador.Controlador_Simulador
+        Simulador.Recalcular_Valores()
+
+        Assert.Equal(90D, Simulador.Base_ICMS)
+        Assert.Equal(16.2D, Simulador.Valor_ICMS)
+        Assert.Equal(10D, Simulador.Valor_IPI)
+        Assert.Equal(154D, Simulador.Base_ICMS_Subst)          ' (100 + 10) x 1.40
+        Assert.Equal(11.52D, Simulador.Valor_ICMS_Subst)       ' 27.72 - 16.20
+        Assert.Equal(1.65D, Simulador.Valor_PIS)
+        Assert.Equal(7.6D, Simulador.Valor_COFINS)
+
+        Controlador.Linha.ICMS_Norm_Percentual_Diferido = 50
+        Simulador.Recalcular_Valores()
+        Assert.Equal(8.1D, Simulador.Valor_ICMS_Diferido)
+        Assert.Equal(8.1D, Simulador.Valor_ICMS)
+    End Sub
+
+    <Fact>
+    Public Sub Proximo_Codigo_Segue_O_Maior_Numerico()
+        Assert.Equal(8, Classe_Classe_Imposto.Proximo_Codigo_Livre({"1", "7", "x", " 3", Nothing}))
+        Assert.Equal(1, Classe_Classe_Imposto.Proximo_Codigo_Livre(New String() {}))
+    End Sub
+
+End Class
