@@ -62,4 +62,18 @@ Public Class Classe_Configuracoes_Filtros
         End Set
     End Property
 
+    ''' <summary>
+    ''' The stored value of the field converted to the type of Padrao, or Padrao when none is stored
+    ''' or it does not convert.
+    ''' </summary>
+    Protected Function Valor_Campo_Tipado(Of T)(Campo As String, Padrao As T) As T
+        Dim Valor = Valor_Campo(Campo)
+        If Valor Is Nothing Then Return Padrao
+        Try
+            Return CType(Convert.ChangeType(Valor, GetType(T), Globalization.CultureInfo.InvariantCulture), T)
+        Catch ex As Exception
+            Return Padrao
+        End Try
+    End Function
+
 End Class

@@ -556,4 +556,14 @@ Public Class Cli_For
         End Set
     End Property
 
+    Private _Status As Integer
+    Public Property Status As Integer
+        Get
+            Return _Status
+        End Get
+        Set(value As Integer)
+            SetProperty(_Status, value)
+        End Set
+    End Property
+
 End Class

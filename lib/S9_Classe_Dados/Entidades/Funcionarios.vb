@@ -136,4 +136,24 @@ Public Class Funcionarios
         End Set
     End Property
 
+    Private _Vendedor As Boolean
+    Public Property Vendedor As Boolean
+        Get
+            Return _Vendedor
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Vendedor, value)
+        End Set
+    End Property
+
+    Private _Tecnico As Boolean
+    Public Property Tecnico As Boolean
+        Get
+            Return _Tecnico
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Tecnico, value)
+        End Set
+    End Property
+
 End Class

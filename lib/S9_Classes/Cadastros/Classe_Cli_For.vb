@@ -1,0 +1,210 @@
+Imports System.Data.Entity
+Imports S9_Ambiente
+Imports S9_Classe_Dados
+Imports S9_Utilitarios_Dados
+
+''' <summary>
+''' Controller of the customers/suppliers (table Cli_For): the register screen's row, the searches
+''' of the search screens (filtered by Controlador_Filtro), code checks and the code fields of the
+''' row (Detalhe_*).
+''' </summary>
+Public Class Classe_Cli_For
+    Inherits S9Classe_Dados(Of Cli_For)
+    Implements IClasse_Dados_Busca_Simples
+
+    Private _Controlador_Filtro As Classe_Configuracoes_Filtros_Cli_For
+    Private ReadOnly _Nome_Tela As String
+    Private _Texto_Pesquisa As String = ""
+
+    ''' <summary>
+    ''' FoiCriadoPelaClasseBase: made by another controller, which opens no filter of its own for it.
+    ''' StartandoAutomatico: the search filters of Nome_Tela (default "Busca_Cli_For") are read at
+    ''' once; otherwise on first use.
+    ''' </summary>
+    Public Sub New(Optional FoiCriadoPelaClasseBase As Boolean = False, Optional StartandoAutomatico As Boolean = False, Optional Nome_Tela As String = "")
+        MyBase.New(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+        Me.FoiCriadoPelaClasseBase = FoiCriadoPelaClasseBase
+        _Nome_Tela = If(String.IsNullOrEmpty(Nome_Tela), "Busca_Cli_For", Nome_Tela)
+        If StartandoAutomatico Then Criar_Controlador_Filtros(_Nome_Tela)
+    End Sub
+
+    Public ReadOnly Property FoiCriadoPelaClasseBase As Boolean
+
+    ''' <summary>Whether the searches read the photos of the rows (the full search layout shows them).</summary>
+    Public Property Pesquisar_Fotos As Boolean
+
+    ''' <summary>Why the last search by code found nothing ("" when it found the row).</summary>
+    Public Property Mensagem_Erro_Busca As String = ""
+
+#Region "Filtros"
+    Public Property Controlador_Filtro As Classe_Configuracoes_Filtros_Cli_For
+        Get
+            If _Controlador_Filtro Is Nothing Then Criar_Controlador_Filtros(_Nome_Tela)
+            Return _Controlador_Filtro
+        End Get
+        Set(value As Classe_Configuracoes_Filtros_Cli_For)
+            _Controlador_Filtro = value
+            Envia_Propriedade_Alterada("Controlador_Filtro")
+        End Set
+    End Property
+
+    ''' <summary>Reads the search filters the user stored for the screen Nome_Tela.</summary>
+    Public Sub Criar_Controlador_Filtros(Nome_Tela As String)
+        Controlador_Filtro = New Classe_Configuracoes_Filtros_Cli_For(Nome_Tela)
+    End Sub
+
+    ''' <summary>Searches the rows whose name, nickname, code or document holds the text, within the filters.</summary>
+    Public Overloads Sub Pesquisar(Texto As String) Implements IClasse_Dados_Busca_Simples.Pesquisar
+        _Texto_Pesquisa = If(Texto, "").Trim()
+        If Controlador_Filtro.Registros_Pagina > 0 Then Qtde_Por_Pagina = Controlador_Filtro.Registros_Pagina
+        MyBase.Pesquisar()
+    End Sub
+
+    Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
+        Return Filtrar(Contexto_Pesquisa.Set(Of Cli_For)(), _Texto_Pesquisa, Controlador_Filtro)
+    End Function
+
+    ''' <summary>The rows of Consulta that hold Texto and meet the filters, in name (or code) order.</summary>
+    Public Shared Function Filtrar(Consulta As IQueryable(Of Cli_For), Texto As String, Filtro As Classe_Configuracoes_Filtros_Cli_For) As IQueryable(Of Cli_For)
+        Dim Tipos = Filtro.Tipos_Selecionados()
+        Consulta = Consulta.Where(Function(C) Tipos.Contains(C.Tipo))
+
+        If Not Filtro.Todos_Ativo_Inativo Then
+            If Filtro.Ativo Then
+                Consulta = Consulta.Where(Function(C) C.Status <> 0)
+            Else
+                Consulta = Consulta.Where(Function(C) C.Status = 0)
+            End If
+        End If
+
+        Dim Cidade = Filtro.Cidade
+        If Not String.IsNullOrEmpty(Cidade) Then Consulta = Consulta.Where(Function(C) C.Cidade = Cidade)
+        Dim Estado = Filtro.Estado
+        If Not String.IsNullOrEmpty(Estado) Then Consulta = Consulta.Where(Function(C) C.Estado = Estado)
+
+        Texto = If(Texto, "").Trim()
+        If Texto <> "" Then
+            If Filtro.Buscar_Apenas_Pelo_Inicio Then
+                Consulta = Consulta.Where(Function(C) C.Nome.StartsWith(Texto) OrElse C.Apelido.StartsWith(Texto) OrElse C.Codigo = Texto)
+            Else
+                Consulta = Consulta.Where(Function(C) C.Nome.Contains(Texto) OrElse C.Apelido.Contains(Texto) OrElse C.Codigo = Texto OrElse C.CNPJ = Texto OrElse C.CPF = Texto)
+            End If
+        End If
+
+        If Filtro.Ordenar_Codigo Then Return Consulta.OrderBy(Function(C) C.Codigo.Length).ThenBy(Function(C) C.Codigo)
+        Return Consulta.OrderBy(Function(C) C.Nome).ThenBy(Function(C) C.Ordem)
+    End Function
+#End Region
+
+#Region "Linha"
+    ''' <summary>A new customer, active, with no code yet.</summary>
+    Public Overrides Sub Nova_Linha()
+        MyBase.Nova_Linha()
+        Linha.Tipo = "C"
+        Linha.Status = 1
+        Linha.Fisica_Juridica = "F"
+    End Sub
+
+    ''' <summary>
+    ''' Reads the row of code Valor (of key Valor with Usar_Ordem), only an active one with
+    ''' Somente_Ativos. When none is found Mensagem_Erro_Busca tells why.
+    ''' </summary>
+    Public Overloads Function Acha1(Valor As Long, Somente_Ativos As Boolean, Usar_Ordem As Boolean) As Boolean
+        Dim Texto_Codigo = Valor.ToString()
+        Dim Ordem = CInt(Valor)
+        Mensagem_Erro_Busca = ""
+        Dim Achou As Boolean
+        If Usar_Ordem Then
+            Achou = Acha1(Function(C) C.Ordem = Ordem AndAlso (Not Somente_Ativos OrElse C.Status <> 0), Nothing, True)
+        Else
+            Achou = Acha1(Function(C) C.Codigo = Texto_Codigo AndAlso (Not Somente_Ativos OrElse C.Status <> 0), Nothing, True)
+        End If
+        If Not Achou AndAlso Valor <> 0 Then
+            Mensagem_Erro_Busca = If(Somente_Ativos, "Nenhum cadastro ativo encontrado com o código " & Texto_Codigo & ".", "Nenhum cadastro encontrado com o código " & Texto_Codigo & ".")
+        End If
+        Return Achou
+    End Function
+
+    ''' <summary>
+    ''' The code and name of another row that already uses Codigo ("" when none does).
+    ''' </summary>
+    Public Function Busca_Codigo_Repetido(Codigo As Object) As String
+        Dim Texto_Codigo = Convert.ToString(Codigo).Trim()
+        If Texto_Codigo = "" Then Return ""
+        Dim Ordem_Atual = If(Linha Is Nothing, 0, Linha.Ordem)
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Outro = Contexto.Set(Of Cli_For)().AsNoTracking().FirstOrDefault(Function(C) C.Codigo = Texto_Codigo AndAlso C.Ordem <> Ordem_Atual)
+            If Outro Is Nothing Then Return ""
+            Return Outro.Codigo & " - " & Outro.Nome
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Gives the new row the next free code of the range Minimo..Maximo (the greatest code used in
+    ''' it plus one, or Minimo). Throws Campo_Incorreto when the range is full.
+    ''' </summary>
+    Public Sub Proximo_Codigo(Maximo As Long, Minimo As Long)
+        Dim Maior = Minimo - 1
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            For Each Codigo In Contexto.Set(Of Cli_For)().AsNoTracking().Select(Function(C) C.Codigo).ToList()
+                Dim Valor As Long
+                If Long.TryParse(Codigo, Valor) AndAlso Valor >= Minimo AndAlso (Maximo <= 0 OrElse Valor <= Maximo) AndAlso Valor > Maior Then Maior = Valor
+            Next
+        End Using
+        Dim Proximo = Math.Max(Maior + 1, Math.Max(Minimo, 1))
+        If Maximo > 0 AndAlso Proximo > Maximo Then
+            Throw New S9_Excecao.Excecoes.Validacao.Campo_Incorreto("Código", "Não há código livre na faixa de " & Minimo & " a " & Maximo & ".")
+        End If
+        Linha.Codigo = Proximo.ToString()
+    End Sub
+#End Region
+
+#Region "Detalhes"
+    Private _Detalhe_Filial As Detalhes_Sub_Tabela(Of Filiais)
+    Private _Detalhe_Vendedor1 As Detalhes_Sub_Tabela(Of Funcionarios)
+    Private _Detalhe_Vendedor2 As Detalhes_Sub_Tabela(Of Funcionarios)
+    Private _Detalhe_Tecnico1 As Detalhes_Sub_Tabela(Of Funcionarios)
+    Private _Detalhe_Tecnico2 As Detalhes_Sub_Tabela(Of Funcionarios)
+
+    ''' <summary>The branch of the row.</summary>
+    Public ReadOnly Property Detalhe_Filial As Detalhes_Sub_Tabela(Of Filiais)
+        Get
+            If _Detalhe_Filial Is Nothing Then _Detalhe_Filial = New Detalhes_Sub_Tabela(Of Filiais)(Conexao, "Codigo", "Nome", "Ordem")
+            Return _Detalhe_Filial
+        End Get
+    End Property
+
+    ''' <summary>The row's seller (Ordem_Vendedor).</summary>
+    Public ReadOnly Property Detalhe_Vendedor1 As Detalhes_Sub_Tabela(Of Funcionarios)
+        Get
+            If _Detalhe_Vendedor1 Is Nothing Then _Detalhe_Vendedor1 = New Detalhes_Sub_Tabela(Of Funcionarios)(Conexao, "Codigo", "Nome", "Ordem", 0, Function(F) F.Vendedor)
+            Return _Detalhe_Vendedor1
+        End Get
+    End Property
+
+    ''' <summary>The row's second seller (Ordem_Vendedor2).</summary>
+    Public ReadOnly Property Detalhe_Vendedor2 As Detalhes_Sub_Tabela(Of Funcionarios)
+        Get
+            If _Detalhe_Vendedor2 Is Nothing Then _Detalhe_Vendedor2 = New Detalhes_Sub_Tabela(Of Funcionarios)(Conexao, "Codigo", "Nome", "Ordem", 0, Function(F) F.Vendedor)
+            Return _Detalhe_Vendedor2
+        End Get
+    End Property
+
+    ''' <summary>The row's technician.</summary>
+    Public ReadOnly Property Detalhe_Tecnico1 As Detalhes_Sub_Tabela(Of Funcionarios)
+        Get
+            If _Detalhe_Tecnico1 Is Nothing Then _Detalhe_Tecnico1 = New Detalhes_Sub_Tabela(Of Funcionarios)(Conexao, "Codigo", "Nome", "Ordem", 0, Function(F) F.Tecnico)
+            Return _Detalhe_Tecnico1
+        End Get
+    End Property
+
+    ''' <summary>The row's second technician.</summary>
+    Public ReadOnly Property Detalhe_Tecnico2 As Detalhes_Sub_Tabela(Of Funcionarios)
+        Get
+            If _Detalhe_Tecnico2 Is Nothing Then _Detalhe_Tecnico2 = New Detalhes_Sub_Tabela(Of Funcionarios)(Conexao, "Codigo", "Nome", "Ordem", 0, Function(F) F.Tecnico)
+            Return _Detalhe_Tecnico2
+        End Get
+    End Property
+#End Region
+
+End Class

@@ -1,0 +1,180 @@
+Imports System.Data.Entity
+Imports S9_Ambiente
+Imports S9_Classe_Dados
+Imports S9_Utilitarios_Dados
+
+''' <summary>
+''' Controller of the employees/users (table Funcionarios): the register screen's row, the searches
+''' of the search screens (filtered by Controlador_Filtro and Pesquisa_Filtro_Obrigatorio),
+''' duplicate checks and the code fields of the row (Detalhe_*).
+''' </summary>
+Public Class Classe_Funcionarios
+    Inherits S9Classe_Dados(Of Funcionarios)
+    Implements IClasse_Dados_Busca_Simples
+
+    Private _Controlador_Filtro As Classe_Configuracoes_Filtros_Funcionarios
+    Private _Texto_Pesquisa As String = ""
+
+    ''' <summary>
+    ''' FoiCriadoPelaClasseBase: made by another controller, which opens no filter of its own for it.
+    ''' StartandoAutomatico: the user's search filters are read at once; otherwise on first use.
+    ''' </summary>
+    Public Sub New(Optional FoiCriadoPelaClasseBase As Boolean = False, Optional StartandoAutomatico As Boolean = False)
+        MyBase.New(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+        Me.FoiCriadoPelaClasseBase = FoiCriadoPelaClasseBase
+        If StartandoAutomatico Then Controlador_Filtro = New Classe_Configuracoes_Filtros_Funcionarios(True)
+    End Sub
+
+    ''' <summary>
+    ''' Id_Gerente: the searches list only the employees who may authorise as managers (super users).
+    ''' </summary>
+    Public Sub New(Id_Gerente As Boolean)
+        Me.New(False, False)
+        Me.Id_Gerente = Id_Gerente
+    End Sub
+
+    Public ReadOnly Property FoiCriadoPelaClasseBase As Boolean
+
+    ''' <summary>The searches list only super users.</summary>
+    Public Property Id_Gerente As Boolean
+
+    ''' <summary>Whether the searches read the photos of the rows (the full search layout shows them).</summary>
+    Public Property Pesquisar_Fotos As Boolean
+
+    ''' <summary>A condition every row of the searches must also meet, checked on the rows read.</summary>
+    Public Property Pesquisa_Filtro_Obrigatorio As Func(Of Funcionarios, Boolean)
+
+#Region "Filtros"
+    Public Property Controlador_Filtro As Classe_Configuracoes_Filtros_Funcionarios
+        Get
+            If _Controlador_Filtro Is Nothing Then _Controlador_Filtro = New Classe_Configuracoes_Filtros_Funcionarios(True)
+            Return _Controlador_Filtro
+        End Get
+        Set(value As Classe_Configuracoes_Filtros_Funcionarios)
+            _Controlador_Filtro = value
+            Envia_Propriedade_Alterada("Controlador_Filtro")
+        End Set
+    End Property
+
+    ''' <summary>Searches the rows whose name, nickname or code holds the text, within the filters.</summary>
+    Public Overloads Sub Pesquisar(Texto As String) Implements IClasse_Dados_Busca_Simples.Pesquisar
+        _Texto_Pesquisa = If(Texto, "").Trim()
+        If Controlador_Filtro.Registros_Pagina > 0 Then Qtde_Por_Pagina = Controlador_Filtro.Registros_Pagina
+        MyBase.Pesquisar()
+    End Sub
+
+    Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
+        Dim Consulta = Filtrar(Contexto_Pesquisa.Set(Of Funcionarios)(), _Texto_Pesquisa, Controlador_Filtro, Id_Gerente)
+        If Pesquisa_Filtro_Obrigatorio Is Nothing Then Return Consulta
+        ' The condition is code, not a query: the rows are read and then checked.
+        Return Consulta.AsEnumerable().Where(Pesquisa_Filtro_Obrigatorio).ToList().AsQueryable()
+    End Function
+
+    ''' <summary>The rows of Consulta that hold Texto and meet the filters, in name order.</summary>
+    Public Shared Function Filtrar(Consulta As IQueryable(Of Funcionarios), Texto As String, Filtro As Classe_Configuracoes_Filtros_Funcionarios, Optional Somente_Gerentes As Boolean = False) As IQueryable(Of Funcionarios)
+        If Somente_Gerentes Then Consulta = Consulta.Where(Function(F) F.Superusuario)
+
+        If Not Filtro.Todos_Vendedor_Tecnico Then
+            If Filtro.Vendedor_Tecnico Then
+                Consulta = Consulta.Where(Function(F) F.Vendedor AndAlso F.Tecnico)
+            ElseIf Filtro.Vendedor AndAlso Filtro.Tecnico Then
+                Consulta = Consulta.Where(Function(F) F.Vendedor OrElse F.Tecnico)
+            ElseIf Filtro.Vendedor Then
+                Consulta = Consulta.Where(Function(F) F.Vendedor)
+            ElseIf Filtro.Tecnico Then
+                Consulta = Consulta.Where(Function(F) F.Tecnico)
+            End If
+        End If
+
+        If Not Filtro.Todos_Ativo_Inativo Then
+            Dim Inativos = Not Filtro.Ativo
+            Consulta = Consulta.Where(Function(F) F.Inativo = Inativos)
+        End If
+
+        Dim Desconsiderar = Filtro.Ordens_Desconsiderar.ToList()
+        If Desconsiderar.Count > 0 Then Consulta = Consulta.Where(Function(F) Not Desconsiderar.Contains(F.Ordem))
+
+        Texto = If(Texto, "").Trim()
+        If Texto <> "" Then
+            If Filtro.Buscar_Apenas_Pelo_Inicio Then
+                Consulta = Consulta.Where(Function(F) F.Nome.StartsWith(Texto) OrElse F.Apelido.StartsWith(Texto) OrElse F.Codigo = Texto)
+            Else
+                Consulta = Consulta.Where(Function(F) F.Nome.Contains(Texto) OrElse F.Apelido.Contains(Texto) OrElse F.Codigo = Texto)
+            End If
+        End If
+
+        Return Consulta.OrderBy(Function(F) F.Nome).ThenBy(Function(F) F.Ordem)
+    End Function
+#End Region
+
+#Region "Linha"
+    ''' <summary>
+    ''' Reads the employee of code Valor (of key Valor with Usar_Ordem); Novo_Contexto drops the
+    ''' unsaved changes of the current one.
+    ''' </summary>
+    Public Overloads Function Acha1(Valor As Long, Novo_Contexto As Boolean, Usar_Ordem As Boolean) As Boolean
+        If Usar_Ordem Then
+            Dim Ordem = CInt(Valor)
+            Return Acha1(Function(F) F.Ordem = Ordem, Nothing, Novo_Contexto)
+        End If
+        Dim Codigo = Valor.ToString()
+        Return Acha1(Function(F) F.Codigo = Codigo, Nothing, Novo_Contexto)
+    End Function
+
+    ''' <summary>True when another employee already uses the code.</summary>
+    Public Function Busca_Codigo_Repitido(Codigo As Object) As Boolean
+        Dim Texto = Convert.ToString(Codigo).Trim()
+        If Texto = "" Then Return False
+        Return Outro_Com(Function(F) F.Codigo = Texto) IsNot Nothing
+    End Function
+
+    ''' <summary>The code of another employee of the same name (0 when none).</summary>
+    Public Function Busca_Nome_Repetido(Nome As String) As Long
+        Dim Texto = If(Nome, "").Trim()
+        If Texto = "" Then Return 0
+        Return Codigo_De(Outro_Com(Function(F) F.Nome = Texto))
+    End Function
+
+    ''' <summary>The code of another employee of the same nickname (0 when none).</summary>
+    Public Function Busca_Apelido_Repetido(Apelido As String) As Long
+        Dim Texto = If(Apelido, "").Trim()
+        If Texto = "" Then Return 0
+        Return Codigo_De(Outro_Com(Function(F) F.Apelido = Texto))
+    End Function
+
+    Private Function Outro_Com(Condicao As Linq.Expressions.Expression(Of Func(Of Funcionarios, Boolean))) As Funcionarios
+        Dim Ordem_Atual = If(Linha Is Nothing, 0, Linha.Ordem)
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Return Contexto.Set(Of Funcionarios)().AsNoTracking().Where(Condicao).FirstOrDefault(Function(F) F.Ordem <> Ordem_Atual)
+        End Using
+    End Function
+
+    Private Shared Function Codigo_De(Funcionario As Funcionarios) As Long
+        Dim Codigo As Long
+        If Funcionario Is Nothing OrElse Not Long.TryParse(Funcionario.Codigo, Codigo) Then Return 0
+        Return Codigo
+    End Function
+#End Region
+
+#Region "Detalhes"
+    Private _Detalhe_Filial As Detalhes_Sub_Tabela(Of Filiais)
+    Private _Detalhe_Cli_For As Detalhes_Sub_Tabela(Of Cli_For)
+
+    ''' <summary>The branch of the employee.</summary>
+    Public ReadOnly Property Detalhe_Filial As Detalhes_Sub_Tabela(Of Filiais)
+        Get
+            If _Detalhe_Filial Is Nothing Then _Detalhe_Filial = New Detalhes_Sub_Tabela(Of Filiais)(Conexao, "Codigo", "Nome", "Ordem")
+            Return _Detalhe_Filial
+        End Get
+    End Property
+
+    ''' <summary>The customer/supplier register of the employee (Ordem_Cli_For).</summary>
+    Public ReadOnly Property Detalhe_Cli_For As Detalhes_Sub_Tabela(Of Cli_For)
+        Get
+            If _Detalhe_Cli_For Is Nothing Then _Detalhe_Cli_For = New Detalhes_Sub_Tabela(Of Cli_For)(Conexao, "Codigo", "Nome", "Ordem")
+            Return _Detalhe_Cli_For
+        End Get
+    End Property
+#End Region
+
+End Class

@@ -1,0 +1,108 @@
+Imports System.Data.Entity
+Imports S9_Ambiente
+Imports S9_Classe_Dados
+
+''' <summary>
+''' Controller of the products and services (table Prod_Serv): the register screen's row, the
+''' searches of the search screens (filtered by Controlador_Filtro) and duplicate checks.
+''' </summary>
+Public Class Classe_ProdServ
+    Inherits S9Classe_Dados(Of Prod_Serv)
+    Implements IClasse_Dados_Busca_Simples
+
+    Private _Controlador_Filtro As Classe_ProdServ_Filtros
+    Private _Texto_Pesquisa As String = ""
+
+    ''' <summary>
+    ''' With_Colecoes: the related rows of a product (prices, stock ...) are read with it.
+    ''' With_Informacoes_Complementares: its complementary data too.
+    ''' </summary>
+    Public Sub New(Optional With_Colecoes As Boolean = False, Optional With_Informacoes_Complementares As Boolean = False)
+        MyBase.New(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+        Me.With_Colecoes = With_Colecoes
+        Me.With_Informacoes_Complementares = With_Informacoes_Complementares
+    End Sub
+
+    Public ReadOnly Property With_Colecoes As Boolean
+    Public ReadOnly Property With_Informacoes_Complementares As Boolean
+
+    ''' <summary>Whether the searches read the photos of the rows (the full search layout shows them).</summary>
+    Public Property Pesquisar_Fotos As Boolean
+
+    ''' <summary>A product (Ordem) the searches never list: the one being edited (0: none).</summary>
+    Public Property Ordem_Produto_Ignorar As Integer
+
+#Region "Filtros"
+    Public Property Controlador_Filtro As Classe_ProdServ_Filtros
+        Get
+            If _Controlador_Filtro Is Nothing Then _Controlador_Filtro = New Classe_ProdServ_Filtros(True)
+            Return _Controlador_Filtro
+        End Get
+        Set(value As Classe_ProdServ_Filtros)
+            _Controlador_Filtro = value
+            Envia_Propriedade_Alterada("Controlador_Filtro")
+        End Set
+    End Property
+
+    ''' <summary>Searches the items whose name, nickname or code holds the text, within the filters.</summary>
+    Public Overloads Sub Pesquisar(Texto As String) Implements IClasse_Dados_Busca_Simples.Pesquisar
+        _Texto_Pesquisa = If(Texto, "").Trim()
+        If Controlador_Filtro.Registros_Pagina > 0 Then Qtde_Por_Pagina = Controlador_Filtro.Registros_Pagina
+        MyBase.Pesquisar()
+    End Sub
+
+    Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
+        Return Filtrar(Contexto_Pesquisa.Set(Of Prod_Serv)(), _Texto_Pesquisa, Controlador_Filtro, Ordem_Produto_Ignorar)
+    End Function
+
+    ''' <summary>The items of Consulta that hold Texto and meet the filters, in name order.</summary>
+    Public Shared Function Filtrar(Consulta As IQueryable(Of Prod_Serv), Texto As String, Filtro As Classe_ProdServ_Filtros, Optional Ordem_Ignorar As Integer = 0) As IQueryable(Of Prod_Serv)
+        Dim Tipos = Filtro.Tipos_Selecionados()
+        Consulta = Consulta.Where(Function(P) Tipos.Contains(P.Tipo))
+        If Ordem_Ignorar <> 0 Then Consulta = Consulta.Where(Function(P) P.Ordem <> Ordem_Ignorar)
+
+        Texto = If(Texto, "").Trim()
+        If Texto <> "" Then
+            If Filtro.Buscar_Apenas_Pelo_Inicio Then
+                Consulta = Consulta.Where(Function(P) P.Nome.StartsWith(Texto) OrElse P.Apelido.StartsWith(Texto) OrElse P.Codigo = Texto)
+            Else
+                Consulta = Consulta.Where(Function(P) P.Nome.Contains(Texto) OrElse P.Apelido.Contains(Texto) OrElse P.Codigo = Texto)
+            End If
+        End If
+
+        Return Consulta.OrderBy(Function(P) P.Nome).ThenBy(Function(P) P.Ordem)
+    End Function
+#End Region
+
+#Region "Linha"
+    ''' <summary>True when another item already uses the code.</summary>
+    Public Function Busca_Codigo_Repitido(Codigo As Object) As Boolean
+        Return Busca_Codigo_Repetido(Codigo) <> ""
+    End Function
+
+    ''' <summary>The code and name of another item that already uses the code ("" when none).</summary>
+    Public Function Busca_Codigo_Repetido(Codigo As Object) As String
+        Dim Texto = Convert.ToString(Codigo).Trim()
+        If Texto = "" Then Return ""
+        Dim Outro = Outro_Com(Function(P) P.Codigo = Texto)
+        If Outro Is Nothing Then Return ""
+        Return Outro.Codigo & " - " & Outro.Nome
+    End Function
+
+    ''' <summary>The code of another item of the same name ("" when none).</summary>
+    Public Function Busca_Nome_Repetido(Nome As String) As String
+        Dim Texto = If(Nome, "").Trim()
+        If Texto = "" Then Return ""
+        Dim Outro = Outro_Com(Function(P) P.Nome = Texto)
+        Return If(Outro Is Nothing, "", Outro.Codigo)
+    End Function
+
+    Private Function Outro_Com(Condicao As Linq.Expressions.Expression(Of Func(Of Prod_Serv, Boolean))) As Prod_Serv
+        Dim Ordem_Atual = If(Linha Is Nothing, 0, Linha.Ordem)
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Return Contexto.Set(Of Prod_Serv)().AsNoTracking().Where(Condicao).FirstOrDefault(Function(P) P.Ordem <> Ordem_Atual)
+        End Using
+    End Function
+#End Region
+
+End Class
