@@ -136,4 +136,44 @@ Public Class Filiais
         End Set
     End Property
 
+    Private _Financeiro_Carencia As Integer
+    Public Property Financeiro_Carencia As Integer
+        Get
+            Return _Financeiro_Carencia
+        End Get
+        Set(value As Integer)
+            SetProperty(_Financeiro_Carencia, value)
+        End Set
+    End Property
+
+    Private _Financeiro_Juros As Decimal
+    Public Property Financeiro_Juros As Decimal
+        Get
+            Return _Financeiro_Juros
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Financeiro_Juros, value)
+        End Set
+    End Property
+
+    Private _Financeiro_Multa As Decimal
+    Public Property Financeiro_Multa As Decimal
+        Get
+            Return _Financeiro_Multa
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Financeiro_Multa, value)
+        End Set
+    End Property
+
+    Private _Financeiro_Trabalha_Credito_Cliente As Boolean
+    Public Property Financeiro_Trabalha_Credito_Cliente As Boolean
+        Get
+            Return _Financeiro_Trabalha_Credito_Cliente
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Financeiro_Trabalha_Credito_Cliente, value)
+        End Set
+    End Property
+
 End Class

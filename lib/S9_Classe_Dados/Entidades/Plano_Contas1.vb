@@ -26,12 +26,12 @@ Public Class Plano_Contas1
         End Set
     End Property
 
-    Private _Fixo As String
-    Public Property Fixo As String
+    Private _Fixo As Boolean
+    Public Property Fixo As Boolean
         Get
             Return _Fixo
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Fixo, value)
         End Set
     End Property
@@ -43,6 +43,16 @@ Public Class Plano_Contas1
         End Get
         Set(value As String)
             SetProperty(_Nome, value)
+        End Set
+    End Property
+
+    Private _Rec_Desp As String
+    Public Property Rec_Desp As String
+        Get
+            Return _Rec_Desp
+        End Get
+        Set(value As String)
+            SetProperty(_Rec_Desp, value)
         End Set
     End Property
 

@@ -26,12 +26,12 @@ Public Class Plano_Contas2
         End Set
     End Property
 
-    Private _Fixo As String
-    Public Property Fixo As String
+    Private _Fixo As Boolean
+    Public Property Fixo As Boolean
         Get
             Return _Fixo
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Fixo, value)
         End Set
     End Property
@@ -43,6 +43,16 @@ Public Class Plano_Contas2
         End Get
         Set(value As String)
             SetProperty(_Nome, value)
+        End Set
+    End Property
+
+    Private _Ordem_Plano_Contas1 As Integer
+    Public Property Ordem_Plano_Contas1 As Integer
+        Get
+            Return _Ordem_Plano_Contas1
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Plano_Contas1, value)
         End Set
     End Property
 

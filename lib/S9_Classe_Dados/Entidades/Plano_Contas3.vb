@@ -46,12 +46,12 @@ Public Class Plano_Contas3
         End Set
     End Property
 
-    Private _Fixo As String
-    Public Property Fixo As String
+    Private _Fixo As Boolean
+    Public Property Fixo As Boolean
         Get
             Return _Fixo
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Fixo, value)
         End Set
     End Property
@@ -113,6 +113,16 @@ Public Class Plano_Contas3
         End Get
         Set(value As String)
             SetProperty(_Plano_Contas2, value)
+        End Set
+    End Property
+
+    Private _Ordem_Plano_Contas2 As Integer
+    Public Property Ordem_Plano_Contas2 As Integer
+        Get
+            Return _Ordem_Plano_Contas2
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Plano_Contas2, value)
         End Set
     End Property
 

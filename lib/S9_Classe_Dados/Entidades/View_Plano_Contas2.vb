@@ -16,4 +16,34 @@ Public Class View_Plano_Contas2
         End Set
     End Property
 
+    Private _Codigo As String
+    Public Property Codigo As String
+        Get
+            Return _Codigo
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo, value)
+        End Set
+    End Property
+
+    Private _Nome As String
+    Public Property Nome As String
+        Get
+            Return _Nome
+        End Get
+        Set(value As String)
+            SetProperty(_Nome, value)
+        End Set
+    End Property
+
+    Private _Nome_Plano_Contas1 As String
+    Public Property Nome_Plano_Contas1 As String
+        Get
+            Return _Nome_Plano_Contas1
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Plano_Contas1, value)
+        End Set
+    End Property
+
 End Class

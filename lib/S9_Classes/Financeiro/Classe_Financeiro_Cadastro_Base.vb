@@ -1,0 +1,144 @@
+Imports System.Data.Entity
+Imports System.Linq.Expressions
+Imports S9_Ambiente
+Imports S9_Classe_Dados
+
+''' <summary>
+''' The controller of a small finance register keyed by Ordem with a Codigo and a Nome (plans of accounts,
+''' cost centres): finds a row by code or by Ordem, proposes the next free code, tells repeated codes and names,
+''' and searches by code or name for the simple search screen.
+''' </summary>
+Public MustInherit Class Classe_Financeiro_Cadastro_Base(Of T As {Class, New})
+    Inherits S9Classe_Dados(Of T)
+    Implements IClasse_Dados_Busca_Simples
+
+    Public Sub New()
+        MyBase.New(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+    End Sub
+
+    ''' <summary>The rows this controller works on (all of the table unless a register narrows it).</summary>
+    Protected Overridable Function Linhas(Contexto As S9DbContext) As IQueryable(Of T)
+        Return Contexto.Set(Of T)()
+    End Function
+
+    Private Shared Function Igual(Campo As String, Valor As Object) As Expression(Of Func(Of T, Boolean))
+        Dim Propriedade = GetType(T).GetProperty(Campo)
+        Dim Tipo = If(Nullable.GetUnderlyingType(Propriedade.PropertyType), Propriedade.PropertyType)
+        Dim Convertido As Object = If(Tipo Is GetType(String), CStr(Valor).Trim(), Convert.ChangeType(Valor, Tipo))
+        Dim P = Expression.Parameter(GetType(T), "L")
+        Return Expression.Lambda(Of Func(Of T, Boolean))(
+            Expression.Equal(Expression.Property(P, Propriedade), Expression.Convert(Expression.Constant(Convertido), Propriedade.PropertyType)), P)
+    End Function
+
+    Private Function Valor_Campo(Linha As T, Campo As String) As Object
+        Return GetType(T).GetProperty(Campo).GetValue(Linha, Nothing)
+    End Function
+
+    ''' <summary>
+    ''' Reads into Linha the row whose code is Valor (whose Ordem, with Usar_Ordem). False when there is none.
+    ''' </summary>
+    Public Overloads Function Acha1(Valor As Object, Usar_Ordem As Boolean) As Boolean
+        If Valor Is Nothing OrElse CStr(Valor).Trim() = "" Then Return False
+        If Usar_Ordem AndAlso Not IsNumeric(Valor) Then Return False
+        Return Acha1(Igual(If(Usar_Ordem, "Ordem", "Codigo"), Valor), Nothing, True)
+    End Function
+
+    ''' <summary>As Acha1(Valor, Usar_Ordem); Volta_Primeira_Aba is the screen's concern.</summary>
+    Public Overloads Function Acha1(Valor As Object, Volta_Primeira_Aba As Boolean, Usar_Ordem As Boolean) As Boolean
+        Return Acha1(Valor, Usar_Ordem)
+    End Function
+
+    ''' <summary>
+    ''' The next free numeric code of Campo (the greatest plus one; past Maximo, the lowest free one), written
+    ''' into the current row when there is one. Por_Filial counts only the rows of branch Ordem_Filial
+    ''' (field Campo_Filial). Raises an exception when every code up to Maximo is taken.
+    ''' </summary>
+    Public Function Proximo_Codigo(Optional Maximo As Long = 0, Optional Campo As String = "Codigo", Optional Por_Filial As Boolean = False,
+                                   Optional Ordem_Filial As Integer = 0, Optional Campo_Filial As String = "Ordem_Filial",
+                                   Optional Prefixo As String = "", Optional Preencher_Zeros As Boolean = False) As Long
+        Dim Usados As New HashSet(Of Long)
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Consulta As IQueryable(Of T) = Linhas(Contexto)
+            If Por_Filial Then Consulta = Consulta.Where(Igual(Campo_Filial, Ordem_Filial))
+            For Each Linha_Lida In Consulta.AsNoTracking().ToList()
+                Dim Valor = Valor_Campo(Linha_Lida, Campo)
+                If Valor IsNot Nothing AndAlso IsNumeric(Valor) Then Usados.Add(CLng(Valor))
+            Next
+        End Using
+
+        Dim Codigo As Long = If(Usados.Count = 0, 1, Usados.Max() + 1)
+        If Maximo > 0 AndAlso Codigo > Maximo Then
+            Codigo = 1
+            While Usados.Contains(Codigo)
+                Codigo += 1
+            End While
+            If Codigo > Maximo Then Throw New InvalidOperationException("Não há mais códigos livres (máximo " & Maximo & ").")
+        End If
+
+        If Linha IsNot Nothing Then
+            Dim Propriedade = GetType(T).GetProperty(Campo)
+            If Propriedade.PropertyType Is GetType(String) Then
+                Propriedade.SetValue(Linha, If(Preencher_Zeros AndAlso Maximo > 0, Codigo.ToString().PadLeft(Maximo.ToString().Length, "0"c), Codigo.ToString()), Nothing)
+            Else
+                Propriedade.SetValue(Linha, Convert.ChangeType(Codigo, If(Nullable.GetUnderlyingType(Propriedade.PropertyType), Propriedade.PropertyType)), Nothing)
+            End If
+        End If
+        Return Codigo
+    End Function
+
+    Private Function Outra_Linha(Campo As String, Valor As Object) As T
+        Dim Ordem_Atual As Integer = If(Linha Is Nothing, 0, CInt(Valor_Campo(Linha, "Ordem")))
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Return Linhas(Contexto).AsNoTracking().Where(Igual(Campo, Valor)).ToList().
+                FirstOrDefault(Function(L) CInt(Valor_Campo(L, "Ordem")) <> Ordem_Atual)
+        End Using
+    End Function
+
+    ''' <summary>True when a row other than the current one has the code Codigo.</summary>
+    Public Function Busca_Codigo_Repitido(Codigo As Object) As Boolean
+        If Codigo Is Nothing OrElse CStr(Codigo).Trim() = "" Then Return False
+        Return Outra_Linha("Codigo", CStr(Codigo).Trim()) IsNot Nothing
+    End Function
+
+    ''' <summary>As Busca_Codigo_Repitido.</summary>
+    Public Function Busca_Codigo_Repetido(Codigo As Object) As Boolean
+        Return Busca_Codigo_Repitido(Codigo)
+    End Function
+
+    ''' <summary>The code of another row named Nome, or 0 when no other row has that name.</summary>
+    Public Function Busca_Nome_Repetido(Nome As String) As Long
+        If String.IsNullOrWhiteSpace(Nome) Then Return 0
+        Dim Outra = Outra_Linha("Nome", Nome.Trim())
+        If Outra Is Nothing Then Return 0
+        Dim Codigo = Valor_Campo(Outra, "Codigo")
+        Return If(IsNumeric(Codigo), CLng(Codigo), CLng(Valor_Campo(Outra, "Ordem")))
+    End Function
+
+    ''' <summary>
+    ''' Lists the rows whose name contains Texto or whose code is Texto (all of them for an empty text), by code.
+    ''' </summary>
+    Public Overloads Sub Pesquisar(Texto As String) Implements IClasse_Dados_Busca_Simples.Pesquisar
+        Executa_Pesquisa(Filtrar(Linhas(Contexto_Lista), Texto), 1)
+    End Sub
+
+    ''' <summary>The rows of the query whose name contains Texto or whose code is Texto, ordered by code.</summary>
+    Protected Shared Function Filtrar(Consulta As IQueryable(Of T), Texto As String) As IQueryable(Of T)
+        Dim P = Expression.Parameter(GetType(T), "L")
+        Dim Codigo = Expression.Property(P, "Codigo")
+        If Not String.IsNullOrWhiteSpace(Texto) Then
+            Dim Nome = Expression.Property(P, "Nome")
+            Dim Contem = Expression.Call(Nome, GetType(String).GetMethod("Contains", {GetType(String)}), Expression.Constant(Texto.Trim()))
+            Dim Condicao As Expression = Contem
+            If Codigo.Type Is GetType(String) Then
+                Condicao = Expression.OrElse(Contem, Expression.Equal(Codigo, Expression.Constant(Texto.Trim())))
+            End If
+            Consulta = Consulta.Where(Expression.Lambda(Of Func(Of T, Boolean))(Condicao, P))
+        End If
+        Return Queryable.OrderBy(Consulta, Expression.Lambda(Of Func(Of T, Object))(Expression.Convert(Codigo, GetType(Object)), P))
+    End Function
+
+    Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
+        Return Filtrar(Linhas(Contexto_Pesquisa), "")
+    End Function
+
+End Class

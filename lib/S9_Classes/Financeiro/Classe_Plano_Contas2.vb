@@ -1,0 +1,30 @@
+Imports S9_Classe_Dados
+Imports S9_Ambiente
+Imports S9_Utilitarios_Dados
+
+''' <summary>
+''' The accounts of level 2 of the plan of accounts (table Plano_Contas2), each under a level 1 account
+''' (Detalhe_Plano_Contas1, stored in Ordem_Plano_Contas1).
+''' </summary>
+Public Class Classe_Plano_Contas2
+    Inherits Classe_Financeiro_Cadastro_Base(Of Plano_Contas2)
+
+    Public ReadOnly Property Detalhe_Plano_Contas1 As New Detalhes_Sub_Tabela(Of Plano_Contas1, Plano_Contas2)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+
+    Public Overrides Property Linha As Plano_Contas2
+        Get
+            Return MyBase.Linha
+        End Get
+        Set(value As Plano_Contas2)
+            MyBase.Linha = value
+            Detalhe_Plano_Contas1.Valor_Salvar = If(value Is Nothing, 0, value.Ordem_Plano_Contas1)
+        End Set
+    End Property
+
+    ''' <summary>Writes the row with the level 1 account chosen in Detalhe_Plano_Contas1.</summary>
+    Public Overrides Sub Gravar_Linha()
+        If Linha IsNot Nothing Then Linha.Ordem_Plano_Contas1 = CInt(Val(Detalhe_Plano_Contas1.Valor_Salvar))
+        MyBase.Gravar_Linha()
+    End Sub
+
+End Class

@@ -1,0 +1,51 @@
+Imports System.Data.Entity
+Imports S9_Ambiente
+Imports S9_Classe_Dados
+Imports S9_Utilitarios_Dados
+
+''' <summary>
+''' The accounts of level 3 of the plan of accounts (table Plano_Contas3), the ones entries are posted to, each
+''' under a level 2 account (Detalhe_Plano_Contas2, stored in Ordem_Plano_Contas2). Built with Rec_Desp ("R" or
+''' "D") it works only on the accounts under revenue or expense level 1 accounts.
+''' </summary>
+Public Class Classe_Plano_Contas3
+    Inherits Classe_Financeiro_Cadastro_Base(Of Plano_Contas3)
+
+    Private ReadOnly _Rec_Desp As String
+
+    Public ReadOnly Property Detalhe_Plano_Contas2 As New Detalhes_Sub_Tabela(Of View_Plano_Contas2, Plano_Contas3)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+
+    Public Sub New()
+        Me.New("")
+    End Sub
+
+    Public Sub New(Rec_Desp As String)
+        _Rec_Desp = If(Rec_Desp, "").Trim().ToUpper()
+    End Sub
+
+    Protected Overrides Function Linhas(Contexto As S9DbContext) As IQueryable(Of Plano_Contas3)
+        If _Rec_Desp = "" Then Return Contexto.Set(Of Plano_Contas3)()
+        Return From P3 In Contexto.Set(Of Plano_Contas3)()
+               Join P2 In Contexto.Set(Of Plano_Contas2)() On P3.Ordem_Plano_Contas2 Equals P2.Ordem
+               Join P1 In Contexto.Set(Of Plano_Contas1)() On P2.Ordem_Plano_Contas1 Equals P1.Ordem
+               Where P1.Rec_Desp = _Rec_Desp
+               Select P3
+    End Function
+
+    Public Overrides Property Linha As Plano_Contas3
+        Get
+            Return MyBase.Linha
+        End Get
+        Set(value As Plano_Contas3)
+            MyBase.Linha = value
+            Detalhe_Plano_Contas2.Valor_Salvar = If(value Is Nothing, 0, value.Ordem_Plano_Contas2)
+        End Set
+    End Property
+
+    ''' <summary>Writes the row with the level 2 account chosen in Detalhe_Plano_Contas2.</summary>
+    Public Overrides Sub Gravar_Linha()
+        If Linha IsNot Nothing Then Linha.Ordem_Plano_Contas2 = CInt(Val(Detalhe_Plano_Contas2.Valor_Salvar))
+        MyBase.Gravar_Linha()
+    End Sub
+
+End Class
