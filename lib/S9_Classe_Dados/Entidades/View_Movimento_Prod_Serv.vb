@@ -156,4 +156,224 @@ Public Class View_Movimento_Prod_Serv
         End Set
     End Property
 
+    Private _Ordem_Tabela_Preco As Integer
+    Public Property Ordem_Tabela_Preco As Integer
+        Get
+            Return _Ordem_Tabela_Preco
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Tabela_Preco, value)
+        End Set
+    End Property
+
+    Private _Ordem_Vendedor As Integer
+    Public Property Ordem_Vendedor As Integer
+        Get
+            Return _Ordem_Vendedor
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Vendedor, value)
+        End Set
+    End Property
+
+    Private _Ordem_Vendedor2 As Integer
+    Public Property Ordem_Vendedor2 As Integer
+        Get
+            Return _Ordem_Vendedor2
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Vendedor2, value)
+        End Set
+    End Property
+
+    Private _Ordem_Comissionado As Integer
+    Public Property Ordem_Comissionado As Integer
+        Get
+            Return _Ordem_Comissionado
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Comissionado, value)
+        End Set
+    End Property
+
+    Private _Codigo_Vendedor As String
+    Public Property Codigo_Vendedor As String
+        Get
+            Return _Codigo_Vendedor
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_Vendedor, value)
+        End Set
+    End Property
+
+    Private _Nome_Vendedor As String
+    Public Property Nome_Vendedor As String
+        Get
+            Return _Nome_Vendedor
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Vendedor, value)
+        End Set
+    End Property
+
+    Private _Codigo_Vendedor2 As String
+    Public Property Codigo_Vendedor2 As String
+        Get
+            Return _Codigo_Vendedor2
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_Vendedor2, value)
+        End Set
+    End Property
+
+    Private _Nome_Vendedor2 As String
+    Public Property Nome_Vendedor2 As String
+        Get
+            Return _Nome_Vendedor2
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Vendedor2, value)
+        End Set
+    End Property
+
+    Private _Codigo_Comissionado As String
+    Public Property Codigo_Comissionado As String
+        Get
+            Return _Codigo_Comissionado
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_Comissionado, value)
+        End Set
+    End Property
+
+    Private _Codigo_Completo As String
+    Public Property Codigo_Completo As String
+        Get
+            Return _Codigo_Completo
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_Completo, value)
+        End Set
+    End Property
+
+    Private _Numero_Linha As Integer
+    Public Property Numero_Linha As Integer
+        Get
+            Return _Numero_Linha
+        End Get
+        Set(value As Integer)
+            SetProperty(_Numero_Linha, value)
+        End Set
+    End Property
+
+    Private _Qtde_Fracionada_Casas_Decimais As Integer
+    Public Property Qtde_Fracionada_Casas_Decimais As Integer
+        Get
+            Return _Qtde_Fracionada_Casas_Decimais
+        End Get
+        Set(value As Integer)
+            SetProperty(_Qtde_Fracionada_Casas_Decimais, value)
+        End Set
+    End Property
+
+    Private _Preco_Fracionado_Casas_Decimais As Integer
+    Public Property Preco_Fracionado_Casas_Decimais As Integer
+        Get
+            Return _Preco_Fracionado_Casas_Decimais
+        End Get
+        Set(value As Integer)
+            SetProperty(_Preco_Fracionado_Casas_Decimais, value)
+        End Set
+    End Property
+
+    Private _Qtde_Conferir As Decimal
+    Public Property Qtde_Conferir As Decimal
+        Get
+            Return _Qtde_Conferir
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Qtde_Conferir, value)
+        End Set
+    End Property
+
+    Private _Desconto_Maximo As Decimal
+    Public Property Desconto_Maximo As Decimal
+        Get
+            Return _Desconto_Maximo
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Desconto_Maximo, value)
+        End Set
+    End Property
+
+    Private _Limita_Desconto As Boolean
+    Public Property Limita_Desconto As Boolean
+        Get
+            Return _Limita_Desconto
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Limita_Desconto, value)
+        End Set
+    End Property
+
+    Private _Utilizou_Preco_Promocional As Boolean
+    Public Property Utilizou_Preco_Promocional As Boolean
+        Get
+            Return _Utilizou_Preco_Promocional
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Utilizou_Preco_Promocional, value)
+        End Set
+    End Property
+
+    Private _Linha_Excluida As Boolean
+    Public Property Linha_Excluida As Boolean
+        Get
+            Return _Linha_Excluida
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Linha_Excluida, value)
+        End Set
+    End Property
+
+    Private _Desconto_Valor As Decimal
+    Public Property Desconto_Valor As Decimal
+        Get
+            Return _Desconto_Valor
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Desconto_Valor, value)
+        End Set
+    End Property
+
+    Private _Preco_Total As Decimal
+    Public Property Preco_Total As Decimal
+        Get
+            Return _Preco_Total
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Preco_Total, value)
+        End Set
+    End Property
+
+    Private _Preco_Total_Com_Desconto As Decimal
+    Public Property Preco_Total_Com_Desconto As Decimal
+        Get
+            Return _Preco_Total_Com_Desconto
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Preco_Total_Com_Desconto, value)
+        End Set
+    End Property
+
+    Private _Observacao As String
+    Public Property Observacao As String
+        Get
+            Return _Observacao
+        End Get
+        Set(value As String)
+            SetProperty(_Observacao, value)
+        End Set
+    End Property
+
 End Class

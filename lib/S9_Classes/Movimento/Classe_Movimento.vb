@@ -1,0 +1,211 @@
+Imports S9_Ambiente
+Imports S9_Ambiente.Enumerador
+Imports S9_Classe_Dados
+Imports S9_Excecao.Excecoes.Validacao
+
+''' <summary>
+''' A movement (sale, purchase, service order, transfer ...): its row (table Movimento), its items
+''' (Controlador_Itens) and operation (Controlador_Operacoes). Gravar_Linha totals the items into the
+''' movement and writes both; Acha1 reads the movement with its items. The screens of each kind of
+''' movement use a controller derived from Classe_Movimento(Of item, item controller).
+''' </summary>
+Public MustInherit Class Classe_Movimento
+    Inherits S9Classe_Dados(Of Movimento)
+
+    Private _Tipo_Tela As S9_Ambiente.Enumerador.Movimento.Telas.Telas_Movimento
+    Private _Movimento_Alterado As Boolean
+    Private _Controlador_Operacoes As Classe_Operacoes_Movimento
+
+    Public Event Gravacao_Concluida(Erro As Exception)
+    Public Event Concluiu_Acha1_Operacao()
+    Public Event Configuracoes_Carregadas()
+    Public Event Serie_Linha_Ocorreu_Erro(ex As Exception)
+    Public Event Lote_Linha_Ocorreu_Erro(ex As Exception)
+    Public Event Confirmar_Desefetivacao(Argumento As Confirmar_DesefetivacaoEventArgs)
+
+    ''' <summary>Asks the screen whether an effected movement may be undone.</summary>
+    Public Class Confirmar_DesefetivacaoEventArgs
+        Inherits EventArgs
+        ''' <summary>Text added to the question shown to the user.</summary>
+        Public Property Mensagem_Complementar As String = ""
+        ''' <summary>Set by the screen when the user refuses.</summary>
+        Public Property Cancelar As Boolean
+    End Class
+
+    ''' <summary>An item the operation swap could not apply to, with the reason.</summary>
+    Public Class Erro_Troca_Operacao
+        Public Property Item As Movimento_Item
+        Public Property Mensagem As String
+    End Class
+
+    Protected Sub New(Tipo_Tela As S9_Ambiente.Enumerador.Movimento.Telas.Telas_Movimento)
+        MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+        _Tipo_Tela = Tipo_Tela
+    End Sub
+
+#Region "Controladores"
+    ''' <summary>The items of the movement.</summary>
+    Public ReadOnly Property Controlador_Itens As Classe_Movimento_Item
+        Get
+            Return Itens()
+        End Get
+    End Property
+
+    Protected MustOverride Function Itens() As Classe_Movimento_Item
+
+    ''' <summary>The operation of the movement (Linha.Tipo_Operacao / the operation row).</summary>
+    Public Property Controlador_Operacoes As Classe_Operacoes_Movimento
+        Get
+            If _Controlador_Operacoes Is Nothing Then _Controlador_Operacoes = Criar_Controlador_Operacoes()
+            Return _Controlador_Operacoes
+        End Get
+        Set(value As Classe_Operacoes_Movimento)
+            _Controlador_Operacoes = value
+        End Set
+    End Property
+
+    Protected Overridable Function Criar_Controlador_Operacoes() As Classe_Operacoes_Movimento
+        If Entrada_Saida_Enum = Tipos_Operacao.Entrada Then Return New Classe_Operacoes_Movimento_Entrada
+        Return New Classe_Operacoes_Movimento_Saida
+    End Function
+#End Region
+
+#Region "Tipo"
+    Public ReadOnly Property Tipo_Tela As S9_Ambiente.Enumerador.Movimento.Telas.Telas_Movimento
+        Get
+            Return _Tipo_Tela
+        End Get
+    End Property
+
+    ''' <summary>Whether the movement is an entry (purchase) or an exit (sale).</summary>
+    Public MustOverride ReadOnly Property Entrada_Saida_Enum As Tipos_Operacao
+
+    ''' <summary>"Entrada" or "Saída", as the messages write it.</summary>
+    Public ReadOnly Property Entrada_Saida As String
+        Get
+            Return If(Entrada_Saida_Enum = Tipos_Operacao.Entrada, "Entrada", "Saída")
+        End Get
+    End Property
+
+    Public ReadOnly Property Entrada_Saida_Minusculo As String
+        Get
+            Return Entrada_Saida.ToLower
+        End Get
+    End Property
+
+    ''' <summary>The kind of operation of the movement (Linha.Tipo_Operacao).</summary>
+    Public ReadOnly Property Tipo_Operacao As Tipos_Operacao
+        Get
+            If Linha Is Nothing OrElse String.IsNullOrEmpty(Linha.Tipo_Operacao) Then Return Entrada_Saida_Enum
+            For Each Valor As Tipos_Operacao In [Enum].GetValues(GetType(Tipos_Operacao))
+                If Equals(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Valor), Linha.Tipo_Operacao) Then Return Valor
+            Next
+            Return Entrada_Saida_Enum
+        End Get
+    End Property
+
+    ''' <summary>Set when the movement or its items changed since it was read or written.</summary>
+    Public Property Movimento_Alterado As Boolean
+        Get
+            Return _Movimento_Alterado
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Movimento_Alterado, value)
+        End Set
+    End Property
+#End Region
+
+#Region "Linha"
+    ''' <summary>A new movement of the current branch, dated today, with no items.</summary>
+    Public Overrides Sub Nova_Linha()
+        MyBase.Nova_Linha()
+        If Ambiente.Filial_Atual.Instancia IsNot Nothing Then Linha.Ordem_Filial = CInt(Ambiente.Filial_Atual.Instancia.Ordem)
+        Linha.Data = Date.Today
+        Linha.Tipo_Operacao = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Entrada_Saida_Enum))
+        Controlador_Itens.Controlador_Movimento = Me
+        Controlador_Itens.Inicia_Lista_Editavel()
+        Movimento_Alterado = False
+    End Sub
+
+    ''' <summary>Reads the movement with its items.</summary>
+    Public Overrides Function Acha1(Ordem As Long, Optional Incluir As String() = Nothing, Optional Novo_Contexto As Boolean = False) As Boolean
+        If Not MyBase.Acha1(Ordem, Incluir, Novo_Contexto) Then Return False
+        Controlador_Itens.Controlador_Movimento = Me
+        Controlador_Itens.Pesquisar()
+        If Linha.Ordem_Filial <> 0 AndAlso Controlador_Operacoes IsNot Nothing Then RaiseEvent Concluiu_Acha1_Operacao()
+        Movimento_Alterado = False
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Checks the items, totals them into the movement and writes the movement with its items.
+    ''' Gravacao_Concluida tells the screen the result (Nothing, or the error).
+    ''' </summary>
+    Public Overrides Sub Gravar_Linha()
+        Try
+            Dim Erros = Controlador_Itens.Validar_Itens()
+            If Erros.Count > 0 Then Throw Erros.Values.First
+            Totalizar(Linha, Controlador_Itens.Lista_Sem_Excluidos)
+            If Linha_Nova Then
+                ' The movement's key is needed by its items: write it first.
+                MyBase.Gravar_Linha()
+            End If
+            Controlador_Itens.Preparar_Gravacao(Contexto_Linha, Linha.Ordem)
+            MyBase.Gravar_Linha()
+            Movimento_Alterado = False
+        Catch ex As Exception
+            RaiseEvent Gravacao_Concluida(ex)
+            Exit Sub
+        End Try
+        RaiseEvent Gravacao_Concluida(Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' Totals the items into the movement: products and services apart, without and with the
+    ''' items' discounts; the movement's general discount and surcharge, freight and accessory
+    ''' expenses then make the final price.
+    ''' </summary>
+    Public Shared Sub Totalizar(Movimento As Movimento, Itens As IEnumerable(Of Movimento_Item))
+        Dim Servico = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Tipos_Prod_Serv.Servico))
+        Dim Produtos = Itens.Where(Function(I) I.Linha_Banco_Dados.Tipo <> Servico).ToList
+        Dim Servicos = Itens.Where(Function(I) I.Linha_Banco_Dados.Tipo = Servico).ToList
+
+        With Movimento
+            .Preco_Total_Prod_Sem_Desconto_Somado = Produtos.Sum(Function(I) I.Preco_Total_Sem_Desconto)
+            .Preco_Total_Serv_Sem_Desconto_Somado = Servicos.Sum(Function(I) I.Preco_Total_Sem_Desconto)
+            .Preco_Total_Prod = Produtos.Sum(Function(I) I.Preco_Total_Com_Desconto)
+            .Preco_Total_Serv = Servicos.Sum(Function(I) I.Preco_Total_Com_Desconto)
+            .Preco_Total_Sem_Desconto_Somado = .Preco_Total_Prod_Sem_Desconto_Somado + .Preco_Total_Serv_Sem_Desconto_Somado
+            .Preco_Total_Com_Desconto_Somado = .Preco_Total_Prod + .Preco_Total_Serv
+            .Desconto_Valor_Somado = .Preco_Total_Sem_Desconto_Somado - .Preco_Total_Com_Desconto_Somado
+            .Preco_Final_Somado = .Preco_Total_Com_Desconto_Somado -
+                                  .Desconto_Total_Prod - .Desconto_Total_Serv - .Desconto_Total_Geral +
+                                  .Acrescimo_Total_Prod + .Acrescimo_Total_Serv + .Acrescimo_Total_Geral +
+                                  .Frete_Valor_Somado + .Despesa_Acessoria
+            If .Preco_Final_Somado < 0 Then Throw New Campo_Incorreto("Desconto", "O desconto é maior que o valor da movimentação.")
+        End With
+    End Sub
+
+    Protected Sub Avisar_Erro_Serie(ex As Exception)
+        RaiseEvent Serie_Linha_Ocorreu_Erro(ex)
+    End Sub
+
+    Protected Sub Avisar_Erro_Lote(ex As Exception)
+        RaiseEvent Lote_Linha_Ocorreu_Erro(ex)
+    End Sub
+
+    Protected Sub Avisar_Configuracoes_Carregadas()
+        RaiseEvent Configuracoes_Carregadas()
+    End Sub
+
+    ''' <summary>
+    ''' Asks the screen to confirm undoing an effected movement; True when it may go on.
+    ''' </summary>
+    Protected Function Confirmar_Desefetivar(Optional Mensagem_Complementar As String = "") As Boolean
+        Dim Argumento As New Confirmar_DesefetivacaoEventArgs With {.Mensagem_Complementar = Mensagem_Complementar}
+        RaiseEvent Confirmar_Desefetivacao(Argumento)
+        Return Not Argumento.Cancelar
+    End Function
+#End Region
+
+End Class

@@ -1,0 +1,35 @@
+Imports S9_Ambiente.Enumerador
+Imports S9_Ambiente.Enumerador.Movimento.Telas
+
+''' <summary>
+''' The movement of the purchase (entry) screen. Somente_Busca makes a controller used only to
+''' search and read movements (to copy or import their items), not to enter one.
+''' </summary>
+Public Class Classe_Movimento_Entrada_Tela_Entrada
+    Inherits Classe_Movimento(Of Movimento_Item_Entrada, Classe_Movimento_Item_Entrada_Tela_Entrada)
+
+    Private ReadOnly _Somente_Busca As Boolean
+
+    Public Sub New()
+        Me.New(False)
+    End Sub
+
+    Public Sub New(Somente_Busca As Boolean)
+        MyBase.New(Telas_Movimento.Entrada, New Classe_Movimento_Item_Entrada_Tela_Entrada)
+        _Somente_Busca = Somente_Busca
+    End Sub
+
+    ''' <summary>True for a controller used only to search movements.</summary>
+    Public ReadOnly Property Somente_Busca As Boolean
+        Get
+            Return _Somente_Busca
+        End Get
+    End Property
+
+    Public Overrides ReadOnly Property Entrada_Saida_Enum As Tipos_Operacao
+        Get
+            Return Tipos_Operacao.Entrada
+        End Get
+    End Property
+
+End Class

@@ -1,0 +1,314 @@
+Imports System.Collections.ObjectModel
+Imports JaltaRio_Classe_Dados
+Imports S9_Ambiente
+Imports S9_Classe_Dados
+Imports S9_Excecao.Excecoes.Validacao
+
+''' <summary>
+''' The items of a movement: the list the screens show (Lista), the item being entered or edited
+''' (Linha), the items marked as deleted (kept until the movement is written) and the checks of
+''' quantities, prices and discounts. The movement controller (Controlador_Movimento) owns it.
+''' </summary>
+Public MustInherit Class Classe_Movimento_Item
+    Inherits BindableBase
+
+    Private ReadOnly _Lista As New ObservableCollection(Of Movimento_Item)
+    Private _Linha As Movimento_Item
+    Private _Controlador_Movimento As Classe_Movimento
+    Private _Qtde_Original_Itens As Integer
+
+    ' Defaults given to each new item (Inicializa_Padroes_Linha).
+    Private _Padrao_Tabela_Preco As Integer
+    Private _Padrao_Vendedor_1 As Integer
+    Private _Padrao_Vendedor_2 As Integer
+    Private _Padrao_Comissionado As Integer
+    Private _Padrao_Codigo_Vendedor_1 As String
+    Private _Padrao_Nome_Vendedor_1 As String
+    Private _Padrao_Codigo_Vendedor_2 As String
+    Private _Padrao_Nome_Vendedor_2 As String
+    Private _Padrao_Codigo_Comissionado As String
+
+    ''' <summary>Whether any movement has an item of the product or service (it can no longer be removed).</summary>
+    Public Shared Function Existe_Movimento_ProdServ(Ordem_Prod_Serv As Integer) As Boolean
+        Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+            Return Contexto.Set(Of View_Movimento_Prod_Serv)().Any(Function(P) P.Ordem_Prod_Serv = Ordem_Prod_Serv)
+        End Using
+    End Function
+
+    ''' <summary>A new, empty item of the type the movement uses.</summary>
+    Public MustOverride Function Instanciar_Linha() As Movimento_Item
+
+    Public Property Controlador_Movimento As Classe_Movimento
+        Get
+            Return _Controlador_Movimento
+        End Get
+        Set(value As Classe_Movimento)
+            _Controlador_Movimento = value
+        End Set
+    End Property
+
+#Region "Listas"
+    ''' <summary>Every item of the movement, those marked as deleted included.</summary>
+    Public ReadOnly Property Lista As ObservableCollection(Of Movimento_Item)
+        Get
+            Return _Lista
+        End Get
+    End Property
+
+    Public ReadOnly Property Lista_Tem_Registros As Boolean
+        Get
+            Return Lista_Sem_Excluidos.Count > 0
+        End Get
+    End Property
+
+    Public ReadOnly Property Lista_Sem_Excluidos As List(Of Movimento_Item)
+        Get
+            Return _Lista.Where(Function(I) Not I.Linha_Banco_Dados.Linha_Excluida).ToList
+        End Get
+    End Property
+
+    Public ReadOnly Property Lista_Produtos As List(Of Movimento_Item)
+        Get
+            Return _Lista.Where(Function(I) Not E_Servico(I)).ToList
+        End Get
+    End Property
+
+    Public ReadOnly Property Lista_Servicos As List(Of Movimento_Item)
+        Get
+            Return _Lista.Where(Function(I) E_Servico(I)).ToList
+        End Get
+    End Property
+
+    Public ReadOnly Property Lista_Produtos_Sem_Excluidos As List(Of Movimento_Item)
+        Get
+            Return Lista_Sem_Excluidos.Where(Function(I) Not E_Servico(I)).ToList
+        End Get
+    End Property
+
+    Public ReadOnly Property Lista_Servicos_Sem_Excluidos As List(Of Movimento_Item)
+        Get
+            Return Lista_Sem_Excluidos.Where(Function(I) E_Servico(I)).ToList
+        End Get
+    End Property
+
+    ''' <summary>The number of items the movement had when it was read.</summary>
+    Public ReadOnly Property Qtde_Original_Itens As Integer
+        Get
+            Return _Qtde_Original_Itens
+        End Get
+    End Property
+
+    Protected Shared Function E_Servico(Item As Movimento_Item) As Boolean
+        Return Item.Linha_Banco_Dados.Tipo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Servico))
+    End Function
+#End Region
+
+#Region "Linha"
+    Public Property Linha As Movimento_Item
+        Get
+            Return _Linha
+        End Get
+        Set(value As Movimento_Item)
+            _Linha = value
+            Envia_Propriedade_Alterada("Linha")
+        End Set
+    End Property
+
+    ''' <summary>Starts a new item (not yet in the list) with the defaults of the movement.</summary>
+    Public Overridable Sub Nova_Linha()
+        Dim Item = Instanciar_Linha()
+        Aplica_Padroes(Item)
+        Linha = Item
+    End Sub
+
+    ''' <summary>
+    ''' Keeps the price table, sellers and commissioned employee that new items get, and gives them
+    ''' to the current item when it is new.
+    ''' </summary>
+    Public Sub Inicializa_Padroes_Linha(Ordem_Tabela_Preco As Integer,
+                                        Optional Ordem_Vendedor_1 As Integer = 0,
+                                        Optional Ordem_Vendedor_2 As Integer = 0,
+                                        Optional Ordem_Comissionado As Integer = 0,
+                                        Optional Codigo_Vendedor_1 As String = "",
+                                        Optional Nome_Vendedor_1 As String = "",
+                                        Optional Codigo_Vendedor_2 As String = "",
+                                        Optional Nome_Vendedor_2 As String = "",
+                                        Optional Codigo_Comissionado As String = "",
+                                        Optional Nome_Comissionado As String = "")
+        _Padrao_Tabela_Preco = Ordem_Tabela_Preco
+        _Padrao_Vendedor_1 = Ordem_Vendedor_1
+        _Padrao_Vendedor_2 = Ordem_Vendedor_2
+        _Padrao_Comissionado = Ordem_Comissionado
+        _Padrao_Codigo_Vendedor_1 = Codigo_Vendedor_1
+        _Padrao_Nome_Vendedor_1 = Nome_Vendedor_1
+        _Padrao_Codigo_Vendedor_2 = Codigo_Vendedor_2
+        _Padrao_Nome_Vendedor_2 = Nome_Vendedor_2
+        _Padrao_Codigo_Comissionado = Codigo_Comissionado
+        If _Linha IsNot Nothing AndAlso Not _Linha.Editando Then Aplica_Padroes(_Linha)
+    End Sub
+
+    Private Sub Aplica_Padroes(Item As Movimento_Item)
+        With Item.Linha_Banco_Dados
+            .Ordem_Tabela_Preco = _Padrao_Tabela_Preco
+            .Ordem_Vendedor = _Padrao_Vendedor_1
+            .Codigo_Vendedor = _Padrao_Codigo_Vendedor_1
+            .Nome_Vendedor = _Padrao_Nome_Vendedor_1
+            .Ordem_Vendedor2 = _Padrao_Vendedor_2
+            .Codigo_Vendedor2 = _Padrao_Codigo_Vendedor_2
+            .Nome_Vendedor2 = _Padrao_Nome_Vendedor_2
+            .Ordem_Comissionado = _Padrao_Comissionado
+            .Codigo_Comissionado = _Padrao_Codigo_Comissionado
+        End With
+    End Sub
+
+    ''' <summary>Makes an item of the list the one being edited.</summary>
+    Public Sub Edita_Linha(Item As Movimento_Item)
+        Item.Editando = True
+        Linha = Item
+    End Sub
+
+    ''' <summary>Adds the item to the list as its last line.</summary>
+    Public Sub Lista_Adiciona_Linha(Item As Movimento_Item)
+        Item.Linha_Banco_Dados.Numero_Linha = If(_Lista.Count = 0, 0, _Lista.Max(Function(I) I.Linha_Banco_Dados.Numero_Linha)) + 1
+        Item.Editando = False
+        _Lista.Add(Item)
+        Envia_Propriedade_Alterada("Lista_Sem_Excluidos")
+        Envia_Propriedade_Alterada("Lista_Tem_Registros")
+    End Sub
+
+    ''' <summary>
+    ''' Validates the current item and adds it to the list when it is new; an item being edited is
+    ''' already there.
+    ''' </summary>
+    Public Sub Gravar_Linha()
+        Validar_Item(_Linha, True)
+        If Not _Lista.Contains(_Linha) Then Lista_Adiciona_Linha(_Linha)
+        _Linha.Editando = False
+    End Sub
+
+    ''' <summary>
+    ''' Removes an item: one never written leaves the list, one already written is marked and
+    ''' deleted when the movement is written.
+    ''' </summary>
+    Public Sub Marca_Linha_Excluida(Item As Movimento_Item)
+        If Item.Linha_Banco_Dados.Ordem = 0 Then
+            _Lista.Remove(Item)
+        Else
+            Item.Linha_Banco_Dados.Linha_Excluida = True
+        End If
+        If Item Is _Linha Then Linha = Nothing
+        Envia_Propriedade_Alterada("Lista_Sem_Excluidos")
+        Envia_Propriedade_Alterada("Lista_Tem_Registros")
+    End Sub
+#End Region
+
+#Region "Validações"
+    ''' <summary>
+    ''' Checks an item: a positive quantity, a price that is not negative and a discount within
+    ''' 0-100 % and, when the product limits it, within its maximum. Verificar_Quantidade False skips
+    ''' the quantity (an item still being entered).
+    ''' </summary>
+    Public Overridable Sub Validar_Item(Item As Movimento_Item, Optional Verificar_Quantidade As Boolean = True)
+        If Item Is Nothing Then Throw New Campo_Obrigatorio_Branco("Código")
+        If Verificar_Quantidade AndAlso Item.Quantidade <= 0 Then Throw New Campo_Incorreto("Quantidade", "A quantidade deve ser maior que zero.")
+        If Item.Preco_Unitario < 0 Then Throw New Campo_Incorreto("Preço Unitário", "O preço unitário não pode ser negativo.")
+        If Item.Desconto_Percentual < 0 OrElse Item.Desconto_Percentual > 100 Then
+            Throw New Campo_Incorreto("Desconto", "O desconto deve estar entre 0 e 100%.")
+        End If
+        If Item.Linha_Banco_Dados.Limita_Desconto AndAlso Item.Desconto_Percentual > Item.Linha_Banco_Dados.Desconto_Maximo Then
+            Throw New Campo_Incorreto("Desconto", "O desconto do item " & Item.Linha_Banco_Dados.Codigo & " é superior ao máximo permitido, que é de " & Item.Linha_Banco_Dados.Desconto_Maximo & "%.")
+        End If
+    End Sub
+
+    Public Sub Validar(Item As Movimento_Item, Verificar_Quantidade As Boolean)
+        Validar_Item(Item, Verificar_Quantidade)
+    End Sub
+
+    ''' <summary>Checks every item not deleted; the items refused, each with its error.</summary>
+    Public Function Validar_Itens() As Dictionary(Of Movimento_Item, Exception)
+        Dim Erros As New Dictionary(Of Movimento_Item, Exception)
+        For Each Item In Lista_Sem_Excluidos
+            Try
+                Validar_Item(Item, True)
+            Catch ex As Exception
+                Erros.Add(Item, ex)
+            End Try
+        Next
+        Return Erros
+    End Function
+
+    ''' <summary>
+    ''' Checks a discount informed for the whole movement (products, services or both) against the
+    ''' items it falls on: an item whose product limits its discount refuses a larger percentage.
+    ''' Promotional prices take no further discount.
+    ''' </summary>
+    Public Sub Valida_Desconto_Lancado(Tipo As Tipo_Item_Desconto_Acrescimo, Valor As Decimal, Percentual As Decimal, Itens As IEnumerable(Of Movimento_Item))
+        If Percentual <= 0 Then Exit Sub
+        Dim Nome_Campo = "Desconto_Percentual_" & Tipo.ToString
+        For Each Item In Itens
+            If Tipo = Tipo_Item_Desconto_Acrescimo.Produto AndAlso E_Servico(Item) Then Continue For
+            If Tipo = Tipo_Item_Desconto_Acrescimo.Servico AndAlso Not E_Servico(Item) Then Continue For
+            If Item.Linha_Banco_Dados.Utilizou_Preco_Promocional Then
+                Throw New Campo_Incorreto(Nome_Campo, "O item " & Item.Linha_Banco_Dados.Codigo & " está com preço promocional e não aceita desconto.")
+            End If
+            If Item.Linha_Banco_Dados.Limita_Desconto AndAlso Percentual > Item.Linha_Banco_Dados.Desconto_Maximo Then
+                Throw New Campo_Incorreto(Nome_Campo, "O desconto informado é superior ao máximo permitido para o item " & Item.Linha_Banco_Dados.Codigo & ", que é de " & Item.Linha_Banco_Dados.Desconto_Maximo & "%.")
+            End If
+        Next
+    End Sub
+#End Region
+
+#Region "Banco de dados"
+    ''' <summary>Reads the items of the movement (Controlador_Movimento.Linha) in line order.</summary>
+    Public Sub Pesquisar()
+        Dim Ordem_Movimento = _Controlador_Movimento.Linha.Ordem
+        Dim Linhas = _Controlador_Movimento.Contexto_Linha.Set(Of View_Movimento_Prod_Serv)().
+                        Where(Function(P) P.Ordem_Movimento = Ordem_Movimento).
+                        OrderBy(Function(P) P.Numero_Linha).ToList
+        _Lista.Clear()
+        For Each Linha_Item In Linhas
+            Dim Item = Instanciar_Linha()
+            Item.Linha_Banco_Dados = Linha_Item
+            Item.Preco_Unitario_Original = Linha_Item.Preco_Unitario
+            _Lista.Add(Item)
+        Next
+        _Qtde_Original_Itens = _Lista.Count
+        Linha = Nothing
+        Envia_Propriedade_Alterada("Lista_Sem_Excluidos")
+        Envia_Propriedade_Alterada("Lista_Tem_Registros")
+    End Sub
+
+    ''' <summary>Starts the empty list of a new movement.</summary>
+    Public Sub Inicia_Lista_Editavel()
+        _Lista.Clear()
+        _Qtde_Original_Itens = 0
+        Linha = Nothing
+        Envia_Propriedade_Alterada("Lista_Sem_Excluidos")
+        Envia_Propriedade_Alterada("Lista_Tem_Registros")
+    End Sub
+
+    ''' <summary>
+    ''' Puts the items' changes in the movement's row context: new items are added with the movement's
+    ''' key, items marked as deleted are removed. The movement controller saves the context.
+    ''' </summary>
+    Friend Sub Preparar_Gravacao(Contexto As S9DbContext, Ordem_Movimento As Integer)
+        Dim Conjunto = Contexto.Set(Of View_Movimento_Prod_Serv)()
+        For Each Item In _Lista.ToList
+            Dim Linha_Item = Item.Linha_Banco_Dados
+            If Linha_Item.Linha_Excluida Then
+                If Linha_Item.Ordem <> 0 Then
+                    If Contexto.Entry(Linha_Item).State = Entity.EntityState.Detached Then Conjunto.Attach(Linha_Item)
+                    Conjunto.Remove(Linha_Item)
+                End If
+                _Lista.Remove(Item)
+            Else
+                Linha_Item.Ordem_Movimento = Ordem_Movimento
+                If Contexto.Entry(Linha_Item).State = Entity.EntityState.Detached Then
+                    If Linha_Item.Ordem = 0 Then Conjunto.Add(Linha_Item) Else Conjunto.Attach(Linha_Item) : Contexto.Entry(Linha_Item).State = Entity.EntityState.Modified
+                End If
+            End If
+        Next
+    End Sub
+#End Region
+
+End Class

@@ -1,0 +1,39 @@
+Imports S9_Ambiente
+Imports S9_Ambiente.Enumerador
+Imports S9_Classe_Dados
+
+''' <summary>
+''' The operation of a movement (table Operacoes): what the movement does with stock, money and
+''' fiscal documents. Only operations of the movement's direction (Entrada_Saida) are found.
+''' </summary>
+Public Class Classe_Operacoes_Movimento
+    Inherits S9Classe_Dados(Of Operacoes)
+
+    Private ReadOnly _Entrada_Saida As Tipos_Operacao
+
+    Public Sub New()
+        Me.New(Tipos_Operacao.Saida)
+    End Sub
+
+    Protected Sub New(Entrada_Saida As Tipos_Operacao)
+        MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+        _Entrada_Saida = Entrada_Saida
+    End Sub
+
+    ''' <summary>Whether the operations are of entry or of exit.</summary>
+    Public ReadOnly Property Operacao As Tipos_Operacao
+        Get
+            Return _Entrada_Saida
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Reads the operation of the given key into Linha, when it is of the movement's direction.
+    ''' Novo_Contexto reads it again from the database.
+    ''' </summary>
+    Public Function Acha1_Movimento_Ordem(Ordem As Integer, Optional Novo_Contexto As Boolean = False) As Boolean
+        Dim Codigo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(_Entrada_Saida))
+        Return Acha1(Function(O) O.Ordem = Ordem AndAlso O.Entrada_Saida = Codigo, Nothing, Novo_Contexto)
+    End Function
+
+End Class

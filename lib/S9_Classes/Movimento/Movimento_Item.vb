@@ -1,0 +1,290 @@
+Imports JaltaRio_Classe_Dados
+Imports S9_Ambiente
+Imports S9_Classe_Dados
+Imports S9_Utilitarios_Dados
+
+''' <summary>
+''' One item (product or service) of a movement: its row (Linha_Banco_Dados) and the rules of its
+''' values. The total without discount is quantity times unit price; the discount is kept as a
+''' percentage and as a value, each following the other; the total with discount is the first less
+''' the discount. Values are rounded to cents.
+''' </summary>
+Public Class Movimento_Item
+    Inherits BindableBase
+
+    Private _Linha_Banco_Dados As View_Movimento_Prod_Serv
+    Private _Editando As Boolean
+    Private _Alterou_Preco As Boolean
+    Private _Preco_Unitario_Original As Decimal
+    Private _Quantidade_Anterior As Decimal
+    Private _Qtde_Estoque As Decimal
+    Private _Data_Validade_Lote As Date?
+    Private _Detalhe_Vendedor1 As Detalhes_Sub_Tabela(Of Funcionarios)
+    Private _Detalhe_Vendedor2 As Detalhes_Sub_Tabela(Of Funcionarios)
+    Private _Detalhe_Comissionado As Detalhes_Sub_Tabela(Of Funcionarios)
+    Private _Detalhe_Tecnico1 As Detalhes_Sub_Tabela(Of Funcionarios)
+    Private _Detalhe_Tecnico2 As Detalhes_Sub_Tabela(Of Funcionarios)
+
+    Public Sub New()
+        Me.New(New View_Movimento_Prod_Serv)
+    End Sub
+
+    Public Sub New(Linha As View_Movimento_Prod_Serv)
+        _Linha_Banco_Dados = Linha
+    End Sub
+
+    Public Property Linha_Banco_Dados As View_Movimento_Prod_Serv
+        Get
+            Return _Linha_Banco_Dados
+        End Get
+        Set(value As View_Movimento_Prod_Serv)
+            _Linha_Banco_Dados = value
+            Envia_Propriedade_Alterada("")
+        End Set
+    End Property
+
+    Public ReadOnly Property Ordem As Integer
+        Get
+            Return _Linha_Banco_Dados.Ordem
+        End Get
+    End Property
+
+    Public ReadOnly Property Codigo As String
+        Get
+            Return _Linha_Banco_Dados.Codigo
+        End Get
+    End Property
+
+    ''' <summary>True while the item is being edited (it is already in the list).</summary>
+    Public Property Editando As Boolean
+        Get
+            Return _Editando
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Editando, value)
+        End Set
+    End Property
+
+#Region "Valores"
+    Public Property Quantidade As Decimal
+        Get
+            Return _Linha_Banco_Dados.Quantidade
+        End Get
+        Set(value As Decimal)
+            If _Linha_Banco_Dados.Quantidade = value Then Exit Property
+            _Linha_Banco_Dados.Quantidade = value
+            Recalcular_Totais()
+            Envia_Propriedade_Alterada("Quantidade")
+        End Set
+    End Property
+
+    ''' <summary>Quantity shown in the item's field; the same value as Quantidade.</summary>
+    Public Property Quantidade_Itens As Decimal
+        Get
+            Return Quantidade
+        End Get
+        Set(value As Decimal)
+            Quantidade = value
+            Envia_Propriedade_Alterada("Quantidade_Itens")
+        End Set
+    End Property
+
+    Public Property Preco_Unitario As Decimal
+        Get
+            Return _Linha_Banco_Dados.Preco_Unitario
+        End Get
+        Set(value As Decimal)
+            If _Linha_Banco_Dados.Preco_Unitario = value Then Exit Property
+            _Linha_Banco_Dados.Preco_Unitario = value
+            Recalcular_Totais()
+            Envia_Propriedade_Alterada("Preco_Unitario")
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Discount as a percentage of the total without discount; setting it sets the discount value.
+    ''' </summary>
+    Public Property Desconto_Percentual As Decimal
+        Get
+            Return _Linha_Banco_Dados.Desconto_Percentual
+        End Get
+        Set(value As Decimal)
+            _Linha_Banco_Dados.Desconto_Percentual = value
+            _Linha_Banco_Dados.Desconto_Valor = Math.Round(Preco_Total_Sem_Desconto * value / 100D, 2, MidpointRounding.AwayFromZero)
+            Atualiza_Total_Com_Desconto()
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Discount as a value; setting it sets the percentage it is of the total without discount.
+    ''' </summary>
+    Public Property Desconto_Valor As Decimal
+        Get
+            Return _Linha_Banco_Dados.Desconto_Valor
+        End Get
+        Set(value As Decimal)
+            _Linha_Banco_Dados.Desconto_Valor = value
+            Dim Total = Preco_Total_Sem_Desconto
+            _Linha_Banco_Dados.Desconto_Percentual = If(Total = 0, 0D, Math.Round(value * 100D / Total, 4, MidpointRounding.AwayFromZero))
+            Atualiza_Total_Com_Desconto()
+        End Set
+    End Property
+
+    Public ReadOnly Property Preco_Total_Sem_Desconto As Decimal
+        Get
+            Return Math.Round(Quantidade * Preco_Unitario, 2, MidpointRounding.AwayFromZero)
+        End Get
+    End Property
+
+    Public ReadOnly Property Preco_Total_Com_Desconto As Decimal
+        Get
+            Return _Linha_Banco_Dados.Preco_Total_Com_Desconto
+        End Get
+    End Property
+
+    ''' <summary>The price the item had when it was entered (the floor of a price change).</summary>
+    Public Property Preco_Unitario_Original As Decimal
+        Get
+            Return _Preco_Unitario_Original
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Preco_Unitario_Original, value)
+        End Set
+    End Property
+
+    ''' <summary>Set when the user changed the unit price by hand (quantity price ranges then no longer apply).</summary>
+    Public Property Alterou_Preco As Boolean
+        Get
+            Return _Alterou_Preco
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Alterou_Preco, value)
+        End Set
+    End Property
+
+    ''' <summary>The quantity before the current edit.</summary>
+    Public Property Quantidade_Anterior As Decimal
+        Get
+            Return _Quantidade_Anterior
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Quantidade_Anterior, value)
+        End Set
+    End Property
+
+    Public Property Qtde_Estoque As Decimal
+        Get
+            Return _Qtde_Estoque
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Qtde_Estoque, value)
+        End Set
+    End Property
+
+    Public Property Data_Validade_Lote As Date?
+        Get
+            Return _Data_Validade_Lote
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data_Validade_Lote, value)
+        End Set
+    End Property
+
+    Public Property Ordem_Tabela_Preco As Integer
+        Get
+            Return _Linha_Banco_Dados.Ordem_Tabela_Preco
+        End Get
+        Set(value As Integer)
+            _Linha_Banco_Dados.Ordem_Tabela_Preco = value
+            Envia_Propriedade_Alterada("Ordem_Tabela_Preco")
+        End Set
+    End Property
+
+    ''' <summary>The price table of the item.</summary>
+    Public ReadOnly Property Tabela_Preco As Integer
+        Get
+            Return _Linha_Banco_Dados.Ordem_Tabela_Preco
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The quantity that, at the unit price, makes the total informed, with the decimal places the
+    ''' product allows for fractional quantities.
+    ''' </summary>
+    Public Function Calcula_Quantidade_Usando_Preco_Total_Sem_Desconto(Preco_Unitario As Decimal, Preco_Total As Decimal) As Decimal
+        If Preco_Unitario = 0 Then Return 0
+        Return Math.Round(Preco_Total / Preco_Unitario, Math.Max(_Linha_Banco_Dados.Qtde_Fracionada_Casas_Decimais, 0), MidpointRounding.AwayFromZero)
+    End Function
+
+    ''' <summary>
+    ''' Keeps the discount percentage after a change of quantity or price and stores the totals.
+    ''' </summary>
+    Private Sub Recalcular_Totais()
+        _Linha_Banco_Dados.Preco_Total = Preco_Total_Sem_Desconto
+        Desconto_Percentual = _Linha_Banco_Dados.Desconto_Percentual
+    End Sub
+
+    Private Sub Atualiza_Total_Com_Desconto()
+        _Linha_Banco_Dados.Preco_Total = Preco_Total_Sem_Desconto
+        _Linha_Banco_Dados.Preco_Total_Com_Desconto = Preco_Total_Sem_Desconto - _Linha_Banco_Dados.Desconto_Valor
+        Envia_Propriedade_Alterada("Desconto_Percentual")
+        Envia_Propriedade_Alterada("Desconto_Valor")
+        Envia_Propriedade_Alterada("Preco_Total_Sem_Desconto")
+        Envia_Propriedade_Alterada("Preco_Total_Com_Desconto")
+    End Sub
+#End Region
+
+#Region "Vendedores"
+    ''' <summary>First seller of the item (Linha_Banco_Dados.Ordem_Vendedor).</summary>
+    Public ReadOnly Property Detalhe_Vendedor1 As Detalhes_Sub_Tabela(Of Funcionarios)
+        Get
+            If _Detalhe_Vendedor1 Is Nothing Then _Detalhe_Vendedor1 = Criar_Detalhe_Funcionario(Sub(Ordem) _Linha_Banco_Dados.Ordem_Vendedor = Ordem)
+            Return _Detalhe_Vendedor1
+        End Get
+    End Property
+
+    ''' <summary>Second seller of the item (Linha_Banco_Dados.Ordem_Vendedor2).</summary>
+    Public ReadOnly Property Detalhe_Vendedor2 As Detalhes_Sub_Tabela(Of Funcionarios)
+        Get
+            If _Detalhe_Vendedor2 Is Nothing Then _Detalhe_Vendedor2 = Criar_Detalhe_Funcionario(Sub(Ordem) _Linha_Banco_Dados.Ordem_Vendedor2 = Ordem)
+            Return _Detalhe_Vendedor2
+        End Get
+    End Property
+
+    ''' <summary>The commissioned employee of the item (Linha_Banco_Dados.Ordem_Comissionado).</summary>
+    Public ReadOnly Property Detalhe_Comissionado As Detalhes_Sub_Tabela(Of Funcionarios)
+        Get
+            If _Detalhe_Comissionado Is Nothing Then _Detalhe_Comissionado = Criar_Detalhe_Funcionario(Sub(Ordem) _Linha_Banco_Dados.Ordem_Comissionado = Ordem)
+            Return _Detalhe_Comissionado
+        End Get
+    End Property
+
+    ''' <summary>First technician of a service item.</summary>
+    Public ReadOnly Property Detalhe_Tecnico1 As Detalhes_Sub_Tabela(Of Funcionarios)
+        Get
+            If _Detalhe_Tecnico1 Is Nothing Then _Detalhe_Tecnico1 = Criar_Detalhe_Funcionario(Nothing)
+            Return _Detalhe_Tecnico1
+        End Get
+    End Property
+
+    ''' <summary>Second technician of a service item.</summary>
+    Public ReadOnly Property Detalhe_Tecnico2 As Detalhes_Sub_Tabela(Of Funcionarios)
+        Get
+            If _Detalhe_Tecnico2 Is Nothing Then _Detalhe_Tecnico2 = Criar_Detalhe_Funcionario(Nothing)
+            Return _Detalhe_Tecnico2
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' An employee code field whose chosen employee (Ordem) is stored in the item's row by Gravar.
+    ''' </summary>
+    Private Function Criar_Detalhe_Funcionario(Gravar As Action(Of Integer)) As Detalhes_Sub_Tabela(Of Funcionarios)
+        Dim Detalhe As New Detalhes_Sub_Tabela(Of Funcionarios)(S9DbContext.Conexao, "Codigo", "Apelido", "Ordem")
+        If Gravar IsNot Nothing Then
+            AddHandler Detalhe.Valor_SalvarChanged, Sub() Gravar(CInt(If(Detalhe.Valor_Salvar, 0)))
+        End If
+        Return Detalhe
+    End Function
+#End Region
+
+End Class
