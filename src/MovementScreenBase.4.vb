@@ -404,7 +404,7 @@ Partial Public MustInherit Class MovementScreenBase
                                                 End Sub
         Tela_Documentos.Controlador.Controlador_Filtro.Ordem_Movimento = Me.Controlador_Movimento.Linha.Ordem
         Tela_Documentos.Exibir_Sem_Tela_Busca(Me.Tela_Raiz, Me.Tela_Em_Si, JaltaRio_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of Window)(Me, Nothing), True, Me.Menu_Pai)
-        Me.Grava_Log_V2(Enumerador.Acao.Abriu_Tela, "Abriu Tela de Documentos")
+        Me.Grava_Log_V2(S9_Classe_Dados.Util.Log.[Enum].Acao_INTERMEDIARIO.Tela, "Abriu Tela de Documentos")
     End Sub
 
     ''' <summary>

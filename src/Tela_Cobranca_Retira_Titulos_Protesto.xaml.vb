@@ -123,7 +123,7 @@ Partial Public Class TelaAcoplavelAuxiliar
         ' Reads the field directly, which works because the constructor already created the
         ' controller through the property. Only customer or credit card receivables get past here.
         ' Any other type throws before Retirar_Protesto is called, so nothing is changed.
-        Select Case Enumerador.Ler_Codigo(Of Enumerador.Financeiro.Tipos_De_Conta_Grupo)(_Controlador.Tipo_Conta)
+        Select Case JaltaRio_Funcoes.Ex_Enumeradores.Ler_Item(Of Enumerador.Financeiro.Tipos_De_Conta_Grupo, String)(_Controlador.Tipo_Conta)
             Case Enumerador.Financeiro.Tipos_De_Conta_Grupo.Receber_Cartao_Credito
                 Protesto_Em_Cartorio = True
 
@@ -188,7 +188,7 @@ Partial Public Class TelaAcoplavelAuxiliar
 
                         ' The report gets only the rows marked Selecionado. The boolean argument
                         ' is True only when the company classifies values as Valor_Livre_Contabil.
-                        Dim r As New Relatorios.Titulos_Protesto.Protesto_Titulos_Cliente.Controlador(Controlador.Controlador_Financeiro_Contas, Controlador.Lista_Contas_Retirar_Protesto.Where(Function(f) f.Selecionado).ToList, Controlador.Filial_Busca.Configuracao_Email_Retirar_Titulo, Controlador.Config_Filial_Empresa.Filial, (Enumerador.Ler_Codigo(Of Enumerador.Formas_Classificar_Valores_Financeiro_Contas)(Controlador.Config_Empresa.Config_Financeiro.Conta_Forma_Classificar_Valores) = Enumerador.Formas_Classificar_Valores_Financeiro_Contas.Valor_Livre_Contabil), Controlador.Config_Empresa.Config_Financeiro.Conta_Meses_Imprimir_Previsao)
+                        Dim r As New Relatorios.Titulos_Protesto.Protesto_Titulos_Cliente.Controlador(Controlador.Controlador_Financeiro_Contas, Controlador.Lista_Contas_Retirar_Protesto.Where(Function(f) f.Selecionado).ToList, Controlador.Filial_Busca.Configuracao_Email_Retirar_Titulo, Controlador.Config_Filial_Empresa.Filial, (JaltaRio_Funcoes.Ex_Enumeradores.Ler_Item(Of Enumerador.Formas_Classificar_Valores_Financeiro_Contas, String)(Controlador.Config_Empresa.Config_Financeiro.Conta_Forma_Classificar_Valores) = Enumerador.Formas_Classificar_Valores_Financeiro_Contas.Valor_Livre_Contabil), Controlador.Config_Empresa.Config_Financeiro.Conta_Meses_Imprimir_Previsao)
 
                         ' The file is named after the report title. With folder "C:\Anexos" and
                         ' title "Aviso", this gives "C:\Anexos\Aviso.pdf". The path concatenation

@@ -575,14 +575,14 @@ Public Class PrintLayoutScreen
                             If D.Botao_Selecionado = "Sim" Then
                                 ' Dpi is set from the screen's vertical DPI before every Shop8
                                 ' import, on both branches.
-                                Controlador_Layout.Dpi = JaltaRio_Funcoes.Sistema.Dpi_Y
+                                Controlador_Layout.Dpi = VisualTreeHelper.GetDpi(Me).PixelsPerInchY
                                 Grid_Layout.Lista_Itens.Clear()
                                 _Controlador_Layout.Nova_Linha()
                                 Importar_Arquivo_Shop8()
                             End If
                         End Sub
                 Else
-                    Controlador_Layout.Dpi = JaltaRio_Funcoes.Sistema.Dpi_Y
+                    Controlador_Layout.Dpi = VisualTreeHelper.GetDpi(Me).PixelsPerInchY
                     Importar_Arquivo_Shop8()
                 End If
         End Select

@@ -528,6 +528,30 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     End Sub
 
     ''' <summary>
+    ''' The SAT menu's extract and e-mail entries open the sale's SAT screen, as B_SAT does, and run
+    ''' that screen's own extract printing and e-mail sending, with its checks.
+    ''' </summary>
+    Private Sub B_SAT_Danfe_MouseUp() Handles B_SAT_Danfe.MouseUp
+        Exibir_Tela_SAT()?.Imprimir_Danfe()
+    End Sub
+
+    Private Sub B_SAT_Email_MouseUp() Handles B_SAT_Email.MouseUp
+        Exibir_Tela_SAT()?.B_Email_Click()
+    End Sub
+
+    Private Function Exibir_Tela_SAT() As Tela_Enviar_SAT
+        If Controlador_Movimento.Linha.Ordem = 0 Then
+            Exibir_Dialogo("Atenção", "Encontre ou grave uma " & Controlador_Movimento.Entrada_Saida & ".", Retorna_Objeto_Foco_Aba_Atual)
+            Return Nothing
+        End If
+        Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
+        Dim Movimento_SAT As Tela_Enviar_SAT = Instancia_Tela_Enviar_SAT(Tela_Raiz, Tela_Em_Si)
+        Movimento_SAT.Controlador = Controlador_Movimento.Controlador_Movimento_SAT
+        Exibir_Tela(Movimento_SAT, Tela_Raiz, Tela_Em_Si)
+        Return Movimento_SAT
+    End Function
+
+    ''' <summary>
     ''' The discount and surcharge panels raise the same event into this one handler.
     ''' </summary>
     Private Sub _UC_Desconto_Acrescimo_Calcula_Desconto(ByVal Novo_Desconto As S9_Classes.Classe_Novos_Descontos_Acrescimos_Movimento) _

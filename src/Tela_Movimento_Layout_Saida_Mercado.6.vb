@@ -583,10 +583,10 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
                                                   Dim _stack As String
                                                   _msg = ex.Message
                                                   _stack = ex.StackTrace
-                                                  Ambiente.Log.Gravar(_msg, Ambiente.Codigo_Empresa_Filial, True, _stack)
+                                                  S9_Classe_Dados.Util.Log.Escrever(ex)
 #Else
                                                   _msg = ex.Message
-                                                  Ambiente.Log.Gravar(_msg, Ambiente.Codigo_Empresa_Filial)
+                                                  S9_Classe_Dados.Util.Log.Escrever(ex)
 #End If
                                                   Exibir_Dialogo("Atenção", _msg, Retorna_Objeto_Foco_Aba_Atual())
                                               End Sub))

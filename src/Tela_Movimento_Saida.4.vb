@@ -334,7 +334,10 @@ Partial Public Class Tela_Movimento_Saida
 
     Private Async Function Copia_Saida(Ordem_Nova_Operacao As Integer, Optional Orcamento As Boolean = False, Optional Apagar_Orcamento As Boolean = False) As Task
 
-        Dim Operacao = Ambiente.Movimento.Operacao.Retorna_Operacao(Ordem_Nova_Operacao)
+        Dim Operacao As Operacoes
+        Using DB = S9DbContext.Conectar_S9_Real()
+            Operacao = DB.Set(Of Operacoes)().FirstOrDefault(Function(O) O.Ordem = Ordem_Nova_Operacao)
+        End Using
         ' Read before the copy, so the log flag reflects the source movement's financial posting.
         Dim Gera_Log = Controlador_Movimento.Linha.Efetivado_Financeiro
 
@@ -348,7 +351,7 @@ Partial Public Class Tela_Movimento_Saida
 
         If Orcamento Then
 
-            Dim Operacao_Nova = Ambiente.Movimento.Operacao.Retorna_Operacao(Ordem_Nova_Operacao)
+            Dim Operacao_Nova = Operacao
 
             Grava_Log_V2(Util.Log.Enum.Acao_GRAVACAO_DESTINO.Criar_Novo_Registro, "Clicou em " & Operacao_Nova.Descricao, Gera_Log)
 

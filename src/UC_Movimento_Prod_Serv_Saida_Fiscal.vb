@@ -61,7 +61,7 @@ Public Class UC_Movimento_Prod_Serv_Saida_Fiscal
     Protected Overrides Sub Continua_Apagando_Produto(ByVal Item_Selecionado As Movimento_Item)
         ' Permission is checked only on the ECF fiscal screen. Other screens go straight to the
         ' base delete.
-        If Tela_Pai.Tela_Enum = Enumerador.Telas.Tela_Movimento_Saida_ECF_fiscal AndAlso Not Tela_Pai.Controlador_Movimento.Permissoes_Movimento.VENDAS_PODE_CANCELAR_ITEM("O funcionário '" & S9_Ambiente.Ambiente.Usuario_Atual.Instancia.Apelido & "' não tem permissão para cancelar um item.") Then
+        If Tela_Pai.Tipo_Tela = Enumerador.Movimento.Telas.Telas_Movimento.Cupom_Fiscal AndAlso Not Tela_Pai.Controlador_Movimento.Permissoes_Movimento.VENDAS_PODE_CANCELAR_ITEM("O funcionário '" & S9_Ambiente.Ambiente.Usuario_Atual.Instancia.Apelido & "' não tem permissão para cancelar um item.") Then
             S9_Funcoes.Dialogo_Modal.Mostrar("Atenção", "O funcionário '" & S9_Ambiente.Ambiente.Usuario_Atual.Instancia.Apelido & "' não tem permissão para cancelar um item.", Tela_Pai.Retorna_Objeto_Foco_Aba_Atual, Nothing, Nothing, False, "OK", S9_Funcoes.Tamanhos_Dialogo_Modal.Medio)
 
             ' Returning before the base call leaves the item on the receipt when permission is
