@@ -15,6 +15,7 @@ Public Class Menu_3_Principal
     Public ReadOnly Property SubMenu_Movimento_Encomendas_Encomendas As New JaltaRioMenu_Principal_Item With {.Name = "SubMenu_Movimento_Encomendas_Encomendas", .Header = "Encomendas"}
     Public ReadOnly Property SubMenu_Cad_ProdServ As New JaltaRioMenu_Principal_Item With {.Name = "SubMenu_Cad_ProdServ", .Header = "Produtos e Serviços"}
     Public ReadOnly Property SubMenu_Cad_Relatorios_CliFor_Cred_Cli As New JaltaRioMenu_Principal_Item With {.Name = "SubMenu_Cad_Relatorios_CliFor_Cred_Cli", .Header = "Créditos de Clientes"}
+    Public ReadOnly Property SubMenu_Relatorios As New JaltaRioMenu_Principal_Item With {.Name = "SubMenu_Relatorios", .Header = "Relatórios"}
 
     Private Sub Menu_3_Principal_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         Menu_Principal.Conteudo_Inicial = New Menu_UC_Boas_Vindas
@@ -53,6 +54,9 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Escritorio, "Licenças", "Licencas", Function() If(Ambiente.Fiscal.Geral.Executando_Fiscal, New Tela_Licencas_Fiscal, New Tela_Licencas))
         Entrada(Menu_Principal.Escritorio, "Liberação Corporate Plus", "Liberacao_Corporate_Plus", Function() If(Ambiente.Fiscal.Geral.Executando_Fiscal, New Tela_Informar_Codigo_Liberacao_Corporate_Plus_Fiscal, New Tela_Informar_Codigo_Liberacao_Corporate_Plus))
         Entrada(Menu_Principal.Escritorio, "Usuários Ativos", "Usuarios_Ativos", Function() If(Ambiente.Fiscal.Geral.Executando_Fiscal, New Tela_Usuarios_Ativos_Fiscal, New Tela_Usuarios_Ativos))
+
+        Menu_Principal.Items.Add(SubMenu_Relatorios)
+        Entrada(SubMenu_Relatorios, "Plano de Contas", "Relatorio_Plano_Contas", Function() New Tela_Rel_Plano_Contas)
     End Sub
 
     Private Shared Function Controlador_Geral() As S9_Classes.Classe_Geral
