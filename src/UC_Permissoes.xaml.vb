@@ -294,6 +294,19 @@ Partial Public Class UC_Permissoes(Of Tipo_Detalhe_Grupo As {Class, New, INotify
 
     End Sub
 
+    Public Sub Remover_Funcionario(ByVal Lista As IList)
+
+        If Lista.Count = 0 Then
+            Dialogo.Exibir(CType(_Container, Grid), CType(_Container_Desabilitar, Grid), "Remover", "Selecione ao menos um funcionário para remover.", Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, B_Apagar_Usuario, Nothing, "", TextAlignment.Center, False, True, False)
+            Exit Sub
+        End If
+
+        Dim Remover = New List(Of Tipo_Detalhe_Funcionario)((From A As Tipo_Detalhe_Funcionario In Lista Select A))
+        DLG_Apagar_Funcionarios = New Dialogo(CType(_Container, Grid), CType(_Container_Desabilitar, Grid), "Remover", "Deseja realmente remover o(s) funcionário(s) selecionado(s) ?",
+                                              {"Sim", "Não"}, {"Estilo_Botao_Apagar", "Estilo_Botao_Busca"}, False, "Não", Tamanhos_Dialogo_Modal.Pequeno, Remover, B_Apagar_Usuario, False, "", True, False)
+
+    End Sub
+
     Public Sub Remover_Grupo(ByVal Lista As IList)
 
         ' An empty selection shows a message and opens no confirmation. A Nothing list throws

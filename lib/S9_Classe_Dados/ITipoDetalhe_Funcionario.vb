@@ -3,7 +3,13 @@
 ''' </summary>
 Public Interface ITipoDetalhe_Funcionario
 
-    Property Dono As Boolean
+    Property Ordem_Pai As Integer
     Property Ordem_Funcionario As Integer
+    Property Dono As Boolean
+    Property Apelido As String
+    Property Cargo As String
+    Property Foto As String
+    Property Data_Alteracao As Date
+    Property Ordem_Funcionario_Alteracao As Integer
 
 End Interface

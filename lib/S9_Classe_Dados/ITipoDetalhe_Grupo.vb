@@ -3,6 +3,12 @@
 ''' </summary>
 Public Interface ITipoDetalhe_Grupo
 
+    Property Ordem_Pai As Integer
     Property Ordem_Grupo As Integer
+    Property Nome_Grupo As String
+    Property Lista As String
+    Property Data_Alteracao As Date
+    Property Ordem_Funcionario_Alteracao As Integer
+    Property Validacao As String
 
 End Interface

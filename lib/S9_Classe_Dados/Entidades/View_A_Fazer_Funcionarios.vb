@@ -1,40 +1,6 @@
-Imports JaltaRio_Classe_Dados
-
 ''' <summary>
-''' Row of the table View_A_Fazer_Funcionarios.
+''' Row of the table View_A_Fazer_Funcionarios: an employee who may see the record Ordem_Pai.
 ''' </summary>
 Public Class View_A_Fazer_Funcionarios
-    Inherits BindableBase
-    Implements ITipoDetalhe_Funcionario
-
-    Private _Ordem As Integer
-    Public Property Ordem As Integer
-        Get
-            Return _Ordem
-        End Get
-        Set(value As Integer)
-            SetProperty(_Ordem, value)
-        End Set
-    End Property
-
-    Private _Dono As Boolean
-    Public Property Dono As Boolean Implements ITipoDetalhe_Funcionario.Dono
-        Get
-            Return _Dono
-        End Get
-        Set(value As Boolean)
-            SetProperty(_Dono, value)
-        End Set
-    End Property
-
-    Private _Ordem_Funcionario As Integer
-    Public Property Ordem_Funcionario As Integer Implements ITipoDetalhe_Funcionario.Ordem_Funcionario
-        Get
-            Return _Ordem_Funcionario
-        End Get
-        Set(value As Integer)
-            SetProperty(_Ordem_Funcionario, value)
-        End Set
-    End Property
-
+    Inherits Detalhe_Seguranca_Funcionario
 End Class

@@ -1,30 +1,6 @@
-Imports JaltaRio_Classe_Dados
-
 ''' <summary>
-''' Row of the table View_Agenda_Grupos.
+''' Row of the table View_Agenda_Grupos: a group of employees who may see the record Ordem_Pai.
 ''' </summary>
 Public Class View_Agenda_Grupos
-    Inherits BindableBase
-    Implements ITipoDetalhe_Grupo
-
-    Private _Ordem As Integer
-    Public Property Ordem As Integer
-        Get
-            Return _Ordem
-        End Get
-        Set(value As Integer)
-            SetProperty(_Ordem, value)
-        End Set
-    End Property
-
-    Private _Ordem_Grupo As Integer
-    Public Property Ordem_Grupo As Integer Implements ITipoDetalhe_Grupo.Ordem_Grupo
-        Get
-            Return _Ordem_Grupo
-        End Get
-        Set(value As Integer)
-            SetProperty(_Ordem_Grupo, value)
-        End Set
-    End Property
-
+    Inherits Detalhe_Seguranca_Grupo
 End Class
