@@ -76,7 +76,7 @@ Public Class Classe_Escritorio_Seguranca(Of Tipo_Grupo As {Class, New, ITipoDeta
         If Lista_Seguranca_Funcionarios.Any(Function(F) F.Ordem_Funcionario = Ordem_Funcionario) Then Exit Sub
         Dim Funcionario = Contexto_Seguranca_Funcionarios.Set(Of Funcionarios)().AsNoTracking().FirstOrDefault(Function(F) F.Ordem = Ordem_Funcionario)
         Dim Linha As New Tipo_Funcionario With {.Ordem_Pai = Ordem_Pai, .Ordem_Funcionario = Ordem_Funcionario, .Dono = Dono,
-                                                 .Data_Alteracao = Date.Now, .Ordem_Funcionario_Alteracao = Usuario_Atual()}
+                                                 .Data_Alteracao = Date.Now, .Ordem_Funcionario_Alteracao = Ordem_Usuario_Atual()}
         If Funcionario IsNot Nothing Then
             Linha.Apelido = Funcionario.Apelido
             Linha.Cargo = Funcionario.Cargo
@@ -180,11 +180,6 @@ Public Class Classe_Escritorio_Seguranca(Of Tipo_Grupo As {Class, New, ITipoDeta
     Private Function Do_Pai(Of T)() As Expression(Of Func(Of T, Boolean))
         Dim Linha = Expression.Parameter(GetType(T), "Linha")
         Return Expression.Lambda(Of Func(Of T, Boolean))(Expression.Equal(Expression.Property(Linha, "Ordem_Pai"), Expression.Constant(Ordem_Pai)), Linha)
-    End Function
-
-    Private Shared Function Usuario_Atual() As Integer
-        Dim Usuario As FuncionariosBase = TryCast(Ambiente.Usuario_Atual.Instancia, FuncionariosBase)
-        Return If(Usuario Is Nothing, 0, Usuario.Ordem)
     End Function
 
 End Class
