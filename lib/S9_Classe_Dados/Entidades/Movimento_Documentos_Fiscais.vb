@@ -76,4 +76,64 @@ Public Class Movimento_Documentos_Fiscais
         End Set
     End Property
 
+    Private _Ordem_Movimento As Integer
+    Public Property Ordem_Movimento As Integer
+        Get
+            Return _Ordem_Movimento
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Movimento, value)
+        End Set
+    End Property
+
+    Private _Tipo_Documento As String
+    Public Property Tipo_Documento As String
+        Get
+            Return _Tipo_Documento
+        End Get
+        Set(value As String)
+            SetProperty(_Tipo_Documento, value)
+        End Set
+    End Property
+
+    Private _Protocolo_Denegado As String
+    Public Property Protocolo_Denegado As String
+        Get
+            Return _Protocolo_Denegado
+        End Get
+        Set(value As String)
+            SetProperty(_Protocolo_Denegado, value)
+        End Set
+    End Property
+
+    Private _Serie As String
+    Public Property Serie As String
+        Get
+            Return _Serie
+        End Get
+        Set(value As String)
+            SetProperty(_Serie, value)
+        End Set
+    End Property
+
+    Private _Chave_Acesso As String
+    Public Property Chave_Acesso As String
+        Get
+            Return _Chave_Acesso
+        End Get
+        Set(value As String)
+            SetProperty(_Chave_Acesso, value)
+        End Set
+    End Property
+
+    Private _XML_Autorizacao As String
+    Public Property XML_Autorizacao As String
+        Get
+            Return _XML_Autorizacao
+        End Get
+        Set(value As String)
+            SetProperty(_XML_Autorizacao, value)
+        End Set
+    End Property
+
 End Class

@@ -15,9 +15,16 @@ Public MustInherit Class Classe_Movimento
     Private _Tipo_Tela As S9_Ambiente.Enumerador.Movimento.Telas.Telas_Movimento
     Private _Movimento_Alterado As Boolean
     Private _Controlador_Operacoes As Classe_Operacoes_Movimento
+    Private _Configuracoes_Movimento As Classe_Configuracoes_Tela_Saida
+    Private _Controlador_Cli_For As Classe_Cli_For_Movimento
+    Private _Controlador_Comissionado As Classe_Cli_For_Movimento
+    Private _Controlador_Vendedor_1 As Classe_Funcionarios
+    Private _Controlador_Vendedor_2 As Classe_Funcionarios
+    Private _Controlador_Documentos_Fiscais As Classe_Movimento_Documentos_Fiscais
 
     Public Event Gravacao_Concluida(Erro As Exception)
     Public Event Concluiu_Acha1_Operacao()
+    Public Event Concluiu_Acha1_Cli_For()
     Public Event Configuracoes_Carregadas()
     Public Event Serie_Linha_Ocorreu_Erro(ex As Exception)
     Public Event Lote_Linha_Ocorreu_Erro(ex As Exception)
@@ -63,6 +70,88 @@ Public MustInherit Class Classe_Movimento
             _Controlador_Operacoes = value
         End Set
     End Property
+
+    ''' <summary>The customer (sale) or supplier (purchase) of the movement (Linha.Ordem_Cli_For).</summary>
+    Public ReadOnly Property Controlador_Cli_For As Classe_Cli_For_Movimento
+        Get
+            If _Controlador_Cli_For Is Nothing Then _Controlador_Cli_For = New Classe_Cli_For_Movimento
+            Return _Controlador_Cli_For
+        End Get
+    End Property
+
+    ''' <summary>The commissioned person of the movement.</summary>
+    Public ReadOnly Property Controlador_Comissionado As Classe_Cli_For_Movimento
+        Get
+            If _Controlador_Comissionado Is Nothing Then _Controlador_Comissionado = New Classe_Cli_For_Movimento
+            Return _Controlador_Comissionado
+        End Get
+    End Property
+
+    ''' <summary>The first seller of the movement (Linha.Ordem_Vendedor1).</summary>
+    Public ReadOnly Property Controlador_Vendedor_1 As Classe_Funcionarios
+        Get
+            If _Controlador_Vendedor_1 Is Nothing Then _Controlador_Vendedor_1 = New Classe_Funcionarios
+            Return _Controlador_Vendedor_1
+        End Get
+    End Property
+
+    ''' <summary>The second seller of the movement (Linha.Ordem_Vendedor2).</summary>
+    Public ReadOnly Property Controlador_Vendedor_2 As Classe_Funcionarios
+        Get
+            If _Controlador_Vendedor_2 Is Nothing Then _Controlador_Vendedor_2 = New Classe_Funcionarios
+            Return _Controlador_Vendedor_2
+        End Get
+    End Property
+
+    ''' <summary>The fiscal documents issued for the movement.</summary>
+    Public ReadOnly Property Controlador_Documentos_Fiscais As Classe_Movimento_Documentos_Fiscais
+        Get
+            If _Controlador_Documentos_Fiscais Is Nothing Then _Controlador_Documentos_Fiscais = New Classe_Movimento_Documentos_Fiscais
+            Return _Controlador_Documentos_Fiscais
+        End Get
+    End Property
+
+    ''' <summary>The settings of the movement's screen, read on first use (Configuracoes_Carregadas).</summary>
+    Public ReadOnly Property Configuracoes_Movimento As Classe_Configuracoes_Tela_Saida
+        Get
+            If _Configuracoes_Movimento Is Nothing Then
+                _Configuracoes_Movimento = Criar_Configuracoes()
+                RaiseEvent Configuracoes_Carregadas()
+            End If
+            Return _Configuracoes_Movimento
+        End Get
+    End Property
+
+    Protected Overridable Function Criar_Configuracoes() As Classe_Configuracoes_Tela_Saida
+        Return New Classe_Configuracoes_Tela_Saida(_Tipo_Tela)
+    End Function
+
+    ''' <summary>The cash register the screen's settings give for receiving (0: the current one).</summary>
+    Public ReadOnly Property Ordem_Caixa_Padrao As Integer
+        Get
+            Return Configuracoes_Movimento.ORDEM_CAIXA_PADRAO
+        End Get
+    End Property
+
+    ''' <summary>"Cliente" or "Fornecedor", as the screen's fields name the movement's person.</summary>
+    Public ReadOnly Property Titulo_Cli_For As String
+        Get
+            Return If(Entrada_Saida_Enum = Tipos_Operacao.Entrada, "Fornecedor", "Cliente")
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Makes the customer or supplier of the key the movement's one (Concluiu_Acha1_Cli_For tells
+    ''' the screen); a key not found leaves the movement without one.
+    ''' </summary>
+    Public Sub Inicia_Cli_For(Ordem_Cli_For As Integer)
+        If Controlador_Cli_For.Acha1_Movimento_Ordem(Ordem_Cli_For) Then
+            If Linha IsNot Nothing Then Linha.Ordem_Cli_For = Controlador_Cli_For.Linha.Ordem
+        ElseIf Linha IsNot Nothing Then
+            Linha.Ordem_Cli_For = 0
+        End If
+        RaiseEvent Concluiu_Acha1_Cli_For()
+    End Sub
 
     Protected Overridable Function Criar_Controlador_Operacoes() As Classe_Operacoes_Movimento
         If Entrada_Saida_Enum = Tipos_Operacao.Entrada Then Return New Classe_Operacoes_Movimento_Entrada

@@ -26,6 +26,10 @@ Public Class Classe_Movimento_Entrada_Tela_Entrada
         End Get
     End Property
 
+    Protected Overrides Function Criar_Configuracoes() As Classe_Configuracoes_Tela_Saida
+        Return New Classe_Configuracoes_Tela_Entrada
+    End Function
+
     Public Overrides ReadOnly Property Entrada_Saida_Enum As Tipos_Operacao
         Get
             Return Tipos_Operacao.Entrada

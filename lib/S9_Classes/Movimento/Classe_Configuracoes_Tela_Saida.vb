@@ -1,0 +1,1367 @@
+Imports System.Runtime.CompilerServices
+Imports S9_Ambiente
+Imports S9_Classe_Dados
+Imports S9_Utilitarios_Dados
+
+''' <summary>
+''' The settings of a movement screen (sale screens, and through Classe_Configuracoes_Tela_Entrada
+''' the purchase screen), kept per branch under the screen's name: each setting is a field of
+''' Classe_Configuracoes_Filtros named as the property; a setting never stored reads as its default
+''' (zero, empty or off). Gravar_Lista_Sync writes the changed settings.
+''' </summary>
+Public Class Classe_Configuracoes_Tela_Saida
+    Inherits Classe_Configuracoes_Filtros
+
+    Private _Detalhe_Plano_Conta_Troca_Simplificada As Detalhes_Sub_Tabela(Of Plano_Contas3)
+
+    Public Sub New(Tipo_Tela As Enumerador.Movimento.Telas.Telas_Movimento)
+        MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID, Filial_Atual_Ordem(), 0, Tipo_Tela.ToString.ToUpper, "", True)
+    End Sub
+
+    Private Shared Function Filial_Atual_Ordem() As Integer
+        If Ambiente.Filial_Atual.Instancia Is Nothing Then Return 0
+        Return CInt(Ambiente.Filial_Atual.Instancia.Ordem)
+    End Function
+
+    Protected Function Ler(Of T)(Padrao As T, <CallerMemberName> Optional Campo As String = Nothing) As T
+        Return Valor_Campo_Tipado(Campo, Padrao)
+    End Function
+
+    Protected Sub Gravar(Valor As Object, <CallerMemberName> Optional Campo As String = Nothing)
+        Valor_Campo(Campo) = Valor
+    End Sub
+
+    ''' <summary>The kinds of operation (Operacoes.Tipo) the screen may use; empty allows all.</summary>
+    Public ReadOnly Property Lista_Operacoes_Permitidas As List(Of String)
+        Get
+            Return Ler("", "OPERACOES_PERMITIDAS").Split(","c).Select(Function(T) T.Trim).Where(Function(T) T <> "").ToList
+        End Get
+    End Property
+
+    ''' <summary>The print layouts chosen for the screen's tickets (field LAYOUTS_TICKET: their keys, comma separated).</summary>
+    Public ReadOnly Property Lista_Layout_Configuravel_Ticket As List(Of Layout_Impressao)
+        Get
+            Dim Ordens = Ler("", "LAYOUTS_TICKET").Split(","c).Where(Function(T) IsNumeric(T)).Select(Function(T) CInt(T)).ToList
+            If Ordens.Count = 0 Then Return New List(Of Layout_Impressao)
+            Return Contexto_Lista.Set(Of Layout_Impressao)().Where(Function(L) Ordens.Contains(L.Ordem)).ToList
+        End Get
+    End Property
+
+    ''' <summary>The account of the plan the simple exchange's credit goes to (PLANO_CONTAS_TROCA_SIMPLIFICADA).</summary>
+    Public ReadOnly Property Detalhe_Plano_Conta_Troca_Simplificada As Detalhes_Sub_Tabela(Of Plano_Contas3)
+        Get
+            If _Detalhe_Plano_Conta_Troca_Simplificada Is Nothing Then
+                _Detalhe_Plano_Conta_Troca_Simplificada = New Detalhes_Sub_Tabela(Of Plano_Contas3)(S9DbContext.Conexao, "Codigo", "Nome", "Ordem")
+                If PLANO_CONTAS_TROCA_SIMPLIFICADA <> 0 Then _Detalhe_Plano_Conta_Troca_Simplificada.Valor_Salvar = PLANO_CONTAS_TROCA_SIMPLIFICADA
+                AddHandler _Detalhe_Plano_Conta_Troca_Simplificada.Valor_SalvarChanged,
+                    Sub() PLANO_CONTAS_TROCA_SIMPLIFICADA = CInt(If(_Detalhe_Plano_Conta_Troca_Simplificada.Valor_Salvar, 0))
+            End If
+            Return _Detalhe_Plano_Conta_Troca_Simplificada
+        End Get
+    End Property
+
+    Public Property ABRIR_GAVETA_AUTOMATICAMENTE As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property ALTERAR_CAIXA_PADRAO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property ALTERAR_CLI_FOR_PADRAO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property ALTERAR_INDICADOR_PRESENCIAL_PADRAO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property ALTERAR_MODELO_NOTA_PADRAO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property ALTERAR_OPERACAO_PADRAO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property ALTERAR_TABELA_PADRAO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property ALTERAR_VENDEDOR1_PADRAO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property ALTERAR_VENDEDOR2_PADRAO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property ALTERA_PRECO_UNITARIO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property ALTERA_PRECO_UNITARIO_SERVICOS As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property ALTERA_TABELA_COM_PRODUTO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property BLOQUEIA_SETA_BAIXO_SERIE As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property BUSCAR_CLIENTE_FILIAL_ATUAL As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property CANCELAR_NFE_DESEFETIVAR_SAIDA As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property CASAS_DECIMAIS As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property CHAMAR_TELA_ENTRADA_LIMPAR As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property CHEQUES_PERMITE_ALTERAR_INTERVALO_PADRAO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property CHEQUES_PRAZO_MAXIMO_DIAS As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property CHEQUES_PRAZO_PADRAO As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property CHEQUES_QTDE_MAXIMA_CHEQUES As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property CHEQUES_TIPO_INTERVALO As String
+        Get
+            Return Ler("")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property CONFIRMAR_ENDERECO_ENTREGA As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property CONSIDERAR_LIMITE_DESCONTO As String
+        Get
+            Return Ler("")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property CTRL_A_AUMENTA_PRECO_UN As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property DESPACHO_ARGOX_MARGEM_ESQUERDA As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property DESPACHO_ARGOX_MARGEM_SUPERIOR As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property DIGITAR_CLIENTE_EXIBIR_CONTAS_ATRASO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property ENVIAR_NFE_COM_CUPOM_IMPRESSO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property ETIQUETA_BALANCA_QTDE As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property EXIGE_OPERACAO_PADRAO_CLIENTE As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property EXIGE_SENHA_PARA_EDITAR_ITENS As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property EXIGE_SENHA_PARA_EXCLUIR_ITENS As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property EXIGE_SENHA_PARA_LIMPAR_TELA As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property FISCAL_IMPRIMIR_TICKET_AUTOMATICAMENTE As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property FISCAL_ORDEM_TICKET As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property FRETE_PAGO_POR As String
+        Get
+            Return Ler("")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property HABILITA_TROCAR_USUARIO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property IMPORTAR_PRODUTOS_VENDEDOR_ATUAL As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property IMPRIME_TICKET_AUTOMATICO_GRAVAR As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property IMPRIME_TICKET_AUTOMATICO_RECEBER As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property IMPRIME_TICKET_GRAVAR_ESCOLHER As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property IMPRIME_TICKET_GRAVAR_FIXO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property IMPRIME_TICKET_RECEBER_ESCOLHER As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property IMPRIME_TICKET_RECEBER_FIXO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property INDICADOR_PRESENCIAL_PADRAO As String
+        Get
+            Return Ler("")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property LEITOR_NAO_PULAR As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property LIMPAR_APOS_RECEBIMENTO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property MANTER_TECNICO1 As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property MANTER_TECNICO2 As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property MODELO_NOTA_PADRAO As String
+        Get
+            Return Ler("")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property MOMENTO_EXIBIR_TELA_ATALHO As String
+        Get
+            Return Ler("")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property MOSTRAR_CONTAGEM_REGRESSIVA As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property MOSTRAR_TELA_CLIENTE As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property MOSTRAR_TELA_CLIENTE_PV As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property NAO_PERMITE_EMISSAO_NOTA_ANTES_EFETIVAR As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property NAO_PERMITE_IMPORTAR_PRODUTOS As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property NAO_PERMITE_IMPORTAR_SERVICOS As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property NAO_PERMITE_IMPRESSAO_TICKET_ANTES_EFETIVAR As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property NAO_PERMITE_IMPRIMIR_APOS_DESEFETIVAR As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property NAO_PERMITE_LOTE_VENCIDO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property NAO_PERMITIR_TROCO_FORMA_PAGAMENTO_DIF_DINHEIRO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property NAO_VENDER_AVISTA_PRAZO_CLIENTE_CONTAS_ATRASO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property NAO_VENDER_CARTAO_CLIENTE_CONTAS_ATRASO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property NAO_VENDER_PRAZO_CLIENTE_CONTAS_ATRASO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property OBRIGATORIEDADE_IMPRESSAO_RECIBO As String
+        Get
+            Return Ler("")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property OPERACAO_ENTRADA_TROCA_SIMPLIFICADA As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property ORDEM_CAIXA_PADRAO As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property ORDEM_CLI_FOR_PADRAO As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property ORDEM_CONTAS_BANCARIAS_PADRAO As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property ORDEM_LAYOUT_FIXO_GRAVAR As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property ORDEM_LAYOUT_FIXO_RECEBER As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property ORDEM_OPERACAO_PADRAO As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property ORDEM_TABELA_PADRAO As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property ORDEM_VENDEDOR1_PADRAO As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property ORDEM_VENDEDOR2_PADRAO As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property PARCELAMENTO_PERMITE_ALTERAR_INTERVALO_PADRAO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property PARCELAMENTO_PERMITE_ALTERAR_TIPO_PARCELAMENTO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property PARCELAMENTO_PRAZO_PADRAO As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property PARCELAMENTO_QUANTIDADE_MAXIMA_DIAS As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property PARCELAMENTO_QUANTIDADE_MAXIMA_PARCELAS As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property PARCELAMENTO_TIPO_INTERVALO As String
+        Get
+            Return Ler("")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property PARCELAMENTO_TIPO_PARCELAMENTO As String
+        Get
+            Return Ler("")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property PERGUNTA_TRANSFROMAR_TROCO_EM_CREDITO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property PERMITE_ALTERAR_INFORMACOES_RECIBO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property PERMITE_ALTERAR_PRECO_LANCADO_TROCA_SIMPLIFICADA As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property PERMITE_ALTERAR_QTD_LANCADO_TROCA_SIMPLIFICADA As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property PERMITE_DIGITAR_PRODUTOS_PRECOS_TROCA_SIMPLIFICADA As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property PERMITE_ENCONTRAR_VENDA_TROCA_SIMPLIFICADA As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property PERMITE_TROCA_SIMPLIFICADA As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property PERMITIR_SERVICOS As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property PERMITIR_VER_CONTAS_EM_ATRASO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property PLANO_CONTAS_TROCA_SIMPLIFICADA As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property PLANO_DE_CONTAS_FRETE_PADRAO As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property PLANO_DE_CONTAS_PADRAO As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property PRAZO_DIAS_APOS_VENCIMENTO_CONSIDERAR_ATRASO As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property PRODUTO_LOTE_UM_POR_LINHA As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property PRODUTO_SERIE_UM_POR_LINHA As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property PUXA_PRECO_TABELA As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property QTDE_CONTAGEM_REGRESSIVA As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property QTDE_MAX_PARCELAS_CARTAO_CREDITO As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property RECEBIMENTO_BOLETO_USAR_CADASTRO_CLIENTE As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property RECEBIMENTO_BOLETO_USAR_CONTA_CONFIGURADA As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property REVERIFICA_ESTOQUE_AO_GRAVAR As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property TEMPERATURA_DESPACHO_ARGOX As String
+        Get
+            Return Ler("")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property TIPOS_RECEBIMENTO_POSSIVEIS_BOLETO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property TIPOS_RECEBIMENTO_POSSIVEIS_CARNE As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property TIPOS_RECEBIMENTO_POSSIVEIS_CARTAO_CONVENIO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property TIPOS_RECEBIMENTO_POSSIVEIS_CARTAO_CREDITO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property TIPOS_RECEBIMENTO_POSSIVEIS_CARTAO_DEBITO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property TIPOS_RECEBIMENTO_POSSIVEIS_CARTEIRA As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property TIPOS_RECEBIMENTO_POSSIVEIS_CHEQUE As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property TIPOS_RECEBIMENTO_POSSIVEIS_CONTA_BANCARIA As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property TIPOS_RECEBIMENTO_POSSIVEIS_CONTA_CLIENTE As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property TIPOS_RECEBIMENTO_POSSIVEIS_CREDITO_ANTERIOR_CLIENTE As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property TIPOS_RECEBIMENTO_POSSIVEIS_VALE As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property UNIR_ITENS_DUPLICADOS As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property USAR_TELA_ENTRADA As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_CABECALHO_SEQUENCIA As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_CABECALHO_TABELA_PRECO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_CABECALHO_VENDEDOR1 As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_CABECALHO_VENDEDOR2 As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_PROD_SERV_ACRESCIMO_PERC As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_PROD_SERV_ACRESCIMO_VALOR As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_PROD_SERV_CAIXAS_COM As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_PROD_SERV_COMISSIONADO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_PROD_SERV_COMPLEMENTO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_PROD_SERV_DESCONTO_PERC As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_PROD_SERV_DESCONTO_VALOR As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_PROD_SERV_ETIQUETA As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_PROD_SERV_FCI As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_PROD_SERV_FOTO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_PROD_SERV_ITEM_PEDIDO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_PROD_SERV_PEDIDO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_PROD_SERV_PERC_ICMS As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_PROD_SERV_PERC_IPI As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_PROD_SERV_PRECO_FINAL As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_PROD_SERV_PRECO_TOTAL As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_PROD_SERV_RECOPI As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_PROD_SERV_TABELA_PRECO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_PROD_SERV_TECNICO1 As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_PROD_SERV_TECNICO2 As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_PROD_SERV_VENDEDOR1 As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_PROD_SERV_VENDEDOR2 As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property VISUALIZAR_QTDE_ESTOQUE As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+End Class
