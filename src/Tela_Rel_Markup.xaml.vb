@@ -27,7 +27,7 @@ Public Class Tela_Rel_Markup
 #Region "Declarações"
     Dim _UC_Rel_Cores As UC_Rel_Markup_Cores
     Dim _UC_Rel_Markup_Geral As UC_Rel_Markup_Geral
-    Dim _UC_Rel_Selecoes As UC_Rel_Markup_Selecoes
+    Dim _UC_Rel_Selecoes As UC_Rel_Markup_Geral
 
     ' Instanciação da classe que servirá de controladora
     Private WithEvents _Controlador As New S9_Classes.Classe_Markup_Relatorio
@@ -58,7 +58,7 @@ Public Class Tela_Rel_Markup
         ' abas são selecionadas
         _UC_Rel_Cores = Slider_Menu.Retorna_UserControl(Of UC_Rel_Markup_Cores)()
         _UC_Rel_Markup_Geral = Slider_Menu.Retorna_UserControl(Of UC_Rel_Markup_Geral)()
-        _UC_Rel_Selecoes = Slider_Menu.Retorna_UserControl(Of UC_Rel_Markup_Selecoes)()
+        _UC_Rel_Selecoes = Slider_Menu.Retorna_UserControl(Of UC_Rel_Markup_Geral)()
 
         ' Default colour thresholds. Valor1 is left as the filter object starts it.
         Controlador.Controlador_Classe_Markup_Relatorio_Filtros.Valor2 = 35
