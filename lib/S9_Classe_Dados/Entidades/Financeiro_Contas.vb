@@ -317,4 +317,114 @@ Public Class Financeiro_Contas
         End Set
     End Property
 
+    Private _Ordem_Filial As Integer
+    Public Property Ordem_Filial As Integer
+        Get
+            Return _Ordem_Filial
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Filial, value)
+        End Set
+    End Property
+
+    Private _Ordem_Vendedor1 As Integer
+    Public Property Ordem_Vendedor1 As Integer
+        Get
+            Return _Ordem_Vendedor1
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Vendedor1, value)
+        End Set
+    End Property
+
+    Private _Ordem_Vendedor2 As Integer
+    Public Property Ordem_Vendedor2 As Integer
+        Get
+            Return _Ordem_Vendedor2
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Vendedor2, value)
+        End Set
+    End Property
+
+    Private _Ordem_Centro_Custo As Integer
+    Public Property Ordem_Centro_Custo As Integer
+        Get
+            Return _Ordem_Centro_Custo
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Centro_Custo, value)
+        End Set
+    End Property
+
+    Private _Ordem_Conta_Bancaria As Integer
+    Public Property Ordem_Conta_Bancaria As Integer
+        Get
+            Return _Ordem_Conta_Bancaria
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Conta_Bancaria, value)
+        End Set
+    End Property
+
+    Private _Ordem_Plano_Contas3 As Integer
+    Public Property Ordem_Plano_Contas3 As Integer
+        Get
+            Return _Ordem_Plano_Contas3
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Plano_Contas3, value)
+        End Set
+    End Property
+
+    Private _Data_Pagamento As Date?
+    Public Property Data_Pagamento As Date?
+        Get
+            Return _Data_Pagamento
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data_Pagamento, value)
+        End Set
+    End Property
+
+    Private _Valor_Pago As Decimal
+    Public Property Valor_Pago As Decimal
+        Get
+            Return _Valor_Pago
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Valor_Pago, value)
+        End Set
+    End Property
+
+    Private _Protestado As Boolean
+    Public Property Protestado As Boolean
+        Get
+            Return _Protestado
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Protestado, value)
+        End Set
+    End Property
+
+    Private _Baixa_Automatica As Boolean
+    Public Property Baixa_Automatica As Boolean
+        Get
+            Return _Baixa_Automatica
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Baixa_Automatica, value)
+        End Set
+    End Property
+
+    Private _Cheque_Chave_Unica As String
+    Public Property Cheque_Chave_Unica As String
+        Get
+            Return _Cheque_Chave_Unica
+        End Get
+        Set(value As String)
+            SetProperty(_Cheque_Chave_Unica, value)
+        End Set
+    End Property
+
 End Class

@@ -1,0 +1,419 @@
+Imports System.Globalization
+Imports JaltaRio_Classe_Dados
+Imports S9_Ambiente
+Imports S9_Ambiente.Enumerador.Financeiro
+Imports S9_Classe_Dados
+Imports S9_Utilitarios_Dados
+
+''' <summary>
+''' The settings of a finance screen (Tela_Origem, payables or receivables), kept per branch by
+''' Classe_Configuracoes_Filtros: which forms of payment it accepts, whether partial or larger payments, change
+''' and its turning into credit are allowed, the limits of interest, fine and discount (percent of the accounts),
+''' cheque limits, and the level 3 accounts entries are posted to (Detalhe_Plano_Contas3_*). A setting never
+''' stored has its default. Carregar_Configuracoes_Anteriores reads the stored ones, Salvar_Configuracoes writes
+''' them, Cancela_Alteracoes goes back to the ones last read or written.
+''' </summary>
+Public Class Classe_Financeiro_Contas_Configuracoes_v2
+    Inherits BindableBase
+
+    Private ReadOnly _Nome_Tela As String
+    Private ReadOnly _Valores As New Dictionary(Of String, Object)
+    Private _Valores_Gravados As New Dictionary(Of String, Object)
+    Private _Carregado As Boolean
+
+    Public ReadOnly Property Tipo_RecPag As Pagar_Receber
+    Public ReadOnly Property Tela_Origem As Tela_De_Origem
+
+    Public Sub New(Tipo_RecPag As Pagar_Receber, Tela_Origem As Tela_De_Origem)
+        Me.Tipo_RecPag = Tipo_RecPag
+        Me.Tela_Origem = Tela_Origem
+        _Nome_Tela = "FINANCEIRO_" & Tela_Origem.ToString().ToUpper() & "_" & Tipo_RecPag.ToString().ToUpper()
+    End Sub
+
+    Public ReadOnly Property Detalhe_Plano_Contas3_Recebimento_Parcelamento As Detalhes_Sub_Tabela(Of Plano_Contas3, Detalhe_Sub_Tabela_Padrao) = Novo_Detalhe()
+    Public ReadOnly Property Detalhe_Plano_Contas3_Recebimento_Cheque As Detalhes_Sub_Tabela(Of Plano_Contas3, Detalhe_Sub_Tabela_Padrao) = Novo_Detalhe()
+    Public ReadOnly Property Detalhe_Plano_Contas3_Recebimento_Cartao As Detalhes_Sub_Tabela(Of Plano_Contas3, Detalhe_Sub_Tabela_Padrao) = Novo_Detalhe()
+    Public ReadOnly Property Detalhe_Plano_Contas3_RecDesp As Detalhes_Sub_Tabela(Of Plano_Contas3, Detalhe_Sub_Tabela_Padrao) = Novo_Detalhe()
+    Public ReadOnly Property Detalhe_Plano_Contas3_Debito As Detalhes_Sub_Tabela(Of Plano_Contas3, Detalhe_Sub_Tabela_Padrao) = Novo_Detalhe()
+    Public ReadOnly Property Detalhe_Plano_Contas3_Taxa As Detalhes_Sub_Tabela(Of Plano_Contas3, Detalhe_Sub_Tabela_Padrao) = Novo_Detalhe()
+    Public ReadOnly Property Detalhe_Plano_Contas3_Troco As Detalhes_Sub_Tabela(Of Plano_Contas3, Detalhe_Sub_Tabela_Padrao) = Novo_Detalhe()
+
+    Private Shared Function Novo_Detalhe() As Detalhes_Sub_Tabela(Of Plano_Contas3, Detalhe_Sub_Tabela_Padrao)
+        Return New Detalhes_Sub_Tabela(Of Plano_Contas3, Detalhe_Sub_Tabela_Padrao)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+    End Function
+
+    Private Function Detalhes() As Dictionary(Of String, Detalhes_Sub_Tabela(Of Plano_Contas3, Detalhe_Sub_Tabela_Padrao))
+        Return New Dictionary(Of String, Detalhes_Sub_Tabela(Of Plano_Contas3, Detalhe_Sub_Tabela_Padrao)) From {{"PLANO_CONTAS3_RECEBIMENTO_PARCELAMENTO", Detalhe_Plano_Contas3_Recebimento_Parcelamento}, {"PLANO_CONTAS3_RECEBIMENTO_CHEQUE", Detalhe_Plano_Contas3_Recebimento_Cheque}, {"PLANO_CONTAS3_RECEBIMENTO_CARTAO", Detalhe_Plano_Contas3_Recebimento_Cartao}, {"PLANO_CONTAS3_RECDESP", Detalhe_Plano_Contas3_RecDesp}, {"PLANO_CONTAS3_DEBITO", Detalhe_Plano_Contas3_Debito}, {"PLANO_CONTAS3_TAXA", Detalhe_Plano_Contas3_Taxa}, {"PLANO_CONTAS3_TROCO", Detalhe_Plano_Contas3_Troco}}
+    End Function
+
+#Region "Valores"
+    ''' <summary>The value of the setting, or Padrao when it was never set nor stored.</summary>
+    Private Function Valor(Nome As String, Padrao As Object) As Object
+        Dim Atual As Object = Nothing
+        If _Valores.TryGetValue(Nome, Atual) AndAlso Atual IsNot Nothing Then Return Atual
+        Return Padrao
+    End Function
+
+    Private Sub Definir(Nome As String, value As Object)
+        _Valores(Nome) = value
+        Envia_Propriedade_Alterada(Nome)
+    End Sub
+
+    ''' <summary>The revenue or expense account entries of the screen go to when none is chosen.</summary>
+    Public Property Plano_Contas_Receita_Despesa_Padrao As Plano_Contas3_Fixos
+        Get
+            Return CType(CInt(Valor("Plano_Contas_Receita_Despesa_Padrao", CInt(Plano_Contas3_Fixos.CLIENTES))), Plano_Contas3_Fixos)
+        End Get
+        Set(value As Plano_Contas3_Fixos)
+            Definir("Plano_Contas_Receita_Despesa_Padrao", CInt(value))
+        End Set
+    End Property
+
+    Public Property Permite_Dinheiro As Boolean
+        Get
+            Return CBool(Valor("Permite_Dinheiro", True))
+        End Get
+        Set(value As Boolean)
+            Definir("Permite_Dinheiro", value)
+        End Set
+    End Property
+
+    Public Property Permite_Cheque As Boolean
+        Get
+            Return CBool(Valor("Permite_Cheque", True))
+        End Get
+        Set(value As Boolean)
+            Definir("Permite_Cheque", value)
+        End Set
+    End Property
+
+    Public Property Permite_Cheque_Pre As Boolean
+        Get
+            Return CBool(Valor("Permite_Cheque_Pre", True))
+        End Get
+        Set(value As Boolean)
+            Definir("Permite_Cheque_Pre", value)
+        End Set
+    End Property
+
+    Public Property Permite_Cheque_Cliente As Boolean
+        Get
+            Return CBool(Valor("Permite_Cheque_Cliente", True))
+        End Get
+        Set(value As Boolean)
+            Definir("Permite_Cheque_Cliente", value)
+        End Set
+    End Property
+
+    Public Property Permite_Cartao_Credito As Boolean
+        Get
+            Return CBool(Valor("Permite_Cartao_Credito", True))
+        End Get
+        Set(value As Boolean)
+            Definir("Permite_Cartao_Credito", value)
+        End Set
+    End Property
+
+    Public Property Permite_Cartao_Debito As Boolean
+        Get
+            Return CBool(Valor("Permite_Cartao_Debito", True))
+        End Get
+        Set(value As Boolean)
+            Definir("Permite_Cartao_Debito", value)
+        End Set
+    End Property
+
+    Public Property Permite_Cartao_Convenio As Boolean
+        Get
+            Return CBool(Valor("Permite_Cartao_Convenio", True))
+        End Get
+        Set(value As Boolean)
+            Definir("Permite_Cartao_Convenio", value)
+        End Set
+    End Property
+
+    Public Property Permite_Carteira As Boolean
+        Get
+            Return CBool(Valor("Permite_Carteira", True))
+        End Get
+        Set(value As Boolean)
+            Definir("Permite_Carteira", value)
+        End Set
+    End Property
+
+    Public Property Permite_Boleto As Boolean
+        Get
+            Return CBool(Valor("Permite_Boleto", True))
+        End Get
+        Set(value As Boolean)
+            Definir("Permite_Boleto", value)
+        End Set
+    End Property
+
+    Public Property Permite_Carne As Boolean
+        Get
+            Return CBool(Valor("Permite_Carne", True))
+        End Get
+        Set(value As Boolean)
+            Definir("Permite_Carne", value)
+        End Set
+    End Property
+
+    Public Property Permite_Parcelamento As Boolean
+        Get
+            Return CBool(Valor("Permite_Parcelamento", True))
+        End Get
+        Set(value As Boolean)
+            Definir("Permite_Parcelamento", value)
+        End Set
+    End Property
+
+    Public Property Permite_Conta_Bancaria As Boolean
+        Get
+            Return CBool(Valor("Permite_Conta_Bancaria", True))
+        End Get
+        Set(value As Boolean)
+            Definir("Permite_Conta_Bancaria", value)
+        End Set
+    End Property
+
+    Public Property Permite_Credito As Boolean
+        Get
+            Return CBool(Valor("Permite_Credito", True))
+        End Get
+        Set(value As Boolean)
+            Definir("Permite_Credito", value)
+        End Set
+    End Property
+
+    Public Property Permite_Vale As Boolean
+        Get
+            Return CBool(Valor("Permite_Vale", True))
+        End Get
+        Set(value As Boolean)
+            Definir("Permite_Vale", value)
+        End Set
+    End Property
+
+    Public Property Permite_Conta_Caderno As Boolean
+        Get
+            Return CBool(Valor("Permite_Conta_Caderno", True))
+        End Get
+        Set(value As Boolean)
+            Definir("Permite_Conta_Caderno", value)
+        End Set
+    End Property
+
+    Public Property Permite_Troca_Produto As Boolean
+        Get
+            Return CBool(Valor("Permite_Troca_Produto", True))
+        End Get
+        Set(value As Boolean)
+            Definir("Permite_Troca_Produto", value)
+        End Set
+    End Property
+
+    Public Property Permite_Lancamento_Nao_Identificado As Boolean
+        Get
+            Return CBool(Valor("Permite_Lancamento_Nao_Identificado", True))
+        End Get
+        Set(value As Boolean)
+            Definir("Permite_Lancamento_Nao_Identificado", value)
+        End Set
+    End Property
+
+    Public Property Permite_Recebimento_Parcial As Boolean
+        Get
+            Return CBool(Valor("Permite_Recebimento_Parcial", True))
+        End Get
+        Set(value As Boolean)
+            Definir("Permite_Recebimento_Parcial", value)
+        End Set
+    End Property
+
+    Public Property Permite_Alterar_Caixa As Boolean
+        Get
+            Return CBool(Valor("Permite_Alterar_Caixa", True))
+        End Get
+        Set(value As Boolean)
+            Definir("Permite_Alterar_Caixa", value)
+        End Set
+    End Property
+
+    Public Property Permite_Alterar_Desconto As Boolean
+        Get
+            Return CBool(Valor("Permite_Alterar_Desconto", True))
+        End Get
+        Set(value As Boolean)
+            Definir("Permite_Alterar_Desconto", value)
+        End Set
+    End Property
+
+    Public Property Cheques_Permite_Alterar_Intervalo As Boolean
+        Get
+            Return CBool(Valor("Cheques_Permite_Alterar_Intervalo", True))
+        End Get
+        Set(value As Boolean)
+            Definir("Cheques_Permite_Alterar_Intervalo", value)
+        End Set
+    End Property
+
+    Public Property Permite_Pagamento_Maior_Que_Total As Boolean
+        Get
+            Return CBool(Valor("Permite_Pagamento_Maior_Que_Total", False))
+        End Get
+        Set(value As Boolean)
+            Definir("Permite_Pagamento_Maior_Que_Total", value)
+        End Set
+    End Property
+
+    Public Property Permite_Recebimento_Maior_Que_Total As Boolean
+        Get
+            Return CBool(Valor("Permite_Recebimento_Maior_Que_Total", False))
+        End Get
+        Set(value As Boolean)
+            Definir("Permite_Recebimento_Maior_Que_Total", value)
+        End Set
+    End Property
+
+    Public Property Pergunta_Se_Troco_Transforma_Em_Credito As Boolean
+        Get
+            Return CBool(Valor("Pergunta_Se_Troco_Transforma_Em_Credito", False))
+        End Get
+        Set(value As Boolean)
+            Definir("Pergunta_Se_Troco_Transforma_Em_Credito", value)
+        End Set
+    End Property
+
+    Public Property Nao_Permite_Troco_Forma_Pagamento_Diferente_Dinheiro As Boolean
+        Get
+            Return CBool(Valor("Nao_Permite_Troco_Forma_Pagamento_Diferente_Dinheiro", False))
+        End Get
+        Set(value As Boolean)
+            Definir("Nao_Permite_Troco_Forma_Pagamento_Diferente_Dinheiro", value)
+        End Set
+    End Property
+
+    Public Property Calcular_Desconto_Juros_Multa_Automaticamente As Boolean
+        Get
+            Return CBool(Valor("Calcular_Desconto_Juros_Multa_Automaticamente", False))
+        End Get
+        Set(value As Boolean)
+            Definir("Calcular_Desconto_Juros_Multa_Automaticamente", value)
+        End Set
+    End Property
+
+    Public Property Limite_Percentual_Juros As Decimal
+        Get
+            Return CDec(Valor("Limite_Percentual_Juros", 100D))
+        End Get
+        Set(value As Decimal)
+            Definir("Limite_Percentual_Juros", value)
+        End Set
+    End Property
+
+    Public Property Limite_Percentual_Multa As Decimal
+        Get
+            Return CDec(Valor("Limite_Percentual_Multa", 100D))
+        End Get
+        Set(value As Decimal)
+            Definir("Limite_Percentual_Multa", value)
+        End Set
+    End Property
+
+    Public Property Limite_Percentual_Desconto As Decimal
+        Get
+            Return CDec(Valor("Limite_Percentual_Desconto", 100D))
+        End Get
+        Set(value As Decimal)
+            Definir("Limite_Percentual_Desconto", value)
+        End Set
+    End Property
+
+    Public Property Cheques_Quantidade_Maxima As Integer
+        Get
+            Return CInt(Valor("Cheques_Quantidade_Maxima", 12))
+        End Get
+        Set(value As Integer)
+            Definir("Cheques_Quantidade_Maxima", value)
+        End Set
+    End Property
+
+    Public Property Cheques_Prazo As Integer
+        Get
+            Return CInt(Valor("Cheques_Prazo", 30))
+        End Get
+        Set(value As Integer)
+            Definir("Cheques_Prazo", value)
+        End Set
+    End Property
+
+#End Region
+
+#Region "Gravação"
+    Private Function Dados() As Classe_Configuracoes_Filtros
+        Dim Filial As Integer = If(Ambiente.Filial_Atual.Instancia Is Nothing, 0, CInt(Ambiente.Filial_Atual.Instancia.Ordem))
+        Return New Classe_Configuracoes_Filtros(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID, Filial, 0, _Nome_Tela, "", True)
+    End Function
+
+    Private Shared Function Tipo_Da_Propriedade(Nome As String) As Type
+        Dim P = GetType(Classe_Financeiro_Contas_Configuracoes_v2).GetProperty(Nome)
+        Return If(P Is Nothing, GetType(String), P.PropertyType)
+    End Function
+
+    ''' <summary>Reads the stored settings of the screen (once; the screen's later changes are kept).</summary>
+    Public Sub Carregar_Configuracoes_Anteriores()
+        If _Carregado Then Exit Sub
+        Dim Lidos = Dados()
+        For Each Linha_Lida In Lidos.Lista.Cast(Of Configuracoes_Filtros)()
+            If Linha_Lida.Valor Is Nothing Then Continue For
+            Dim D As Detalhes_Sub_Tabela(Of Plano_Contas3, Detalhe_Sub_Tabela_Padrao) = Nothing
+            If Detalhes().TryGetValue(Linha_Lida.Campo, D) Then
+                D.Valor_Salvar = CInt(Val(Linha_Lida.Valor))
+            Else
+                Dim Tipo = Tipo_Da_Propriedade(Linha_Lida.Campo)
+                If Tipo.IsEnum Then Tipo = GetType(Integer)
+                _Valores(Linha_Lida.Campo) = Convert.ChangeType(Linha_Lida.Valor, Tipo, CultureInfo.InvariantCulture)
+            End If
+        Next
+        _Carregado = True
+        Guardar_Gravados()
+        Envia_Propriedade_Alterada("")
+    End Sub
+
+    ''' <summary>Writes every setting changed or read, and the accounts chosen.</summary>
+    Public Sub Salvar_Configuracoes()
+        Dim Gravar = Dados()
+        For Each Par In _Valores
+            Gravar.Valor_Campo(Par.Key) = Par.Value
+        Next
+        For Each D In Detalhes()
+            Gravar.Valor_Campo(D.Key) = If(D.Value.Valor_Salvar Is Nothing, Nothing, CStr(D.Value.Valor_Salvar))
+        Next
+        Gravar.Gravar_Lista_Sync()
+        Guardar_Gravados()
+    End Sub
+
+    ''' <summary>Drops the changes made since the settings were last read or written.</summary>
+    Public Sub Cancela_Alteracoes()
+        _Valores.Clear()
+        Dim Campos_Detalhes = Detalhes()
+        For Each Par In _Valores_Gravados
+            If Campos_Detalhes.ContainsKey(Par.Key) Then
+                Campos_Detalhes(Par.Key).Valor_Salvar = Par.Value
+            Else
+                _Valores(Par.Key) = Par.Value
+            End If
+        Next
+        Envia_Propriedade_Alterada("")
+    End Sub
+
+    Private Sub Guardar_Gravados()
+        _Valores_Gravados = New Dictionary(Of String, Object)(_Valores)
+        For Each D In Detalhes()
+            _Valores_Gravados(D.Key) = D.Value.Valor_Salvar
+        Next
+    End Sub
+#End Region
+
+End Class

@@ -1,0 +1,424 @@
+Imports System.Collections.ObjectModel
+Imports JaltaRio_Classe_Dados
+Imports S9_Ambiente
+Imports S9_Ambiente.Enumerador.Financeiro
+Imports S9_Classe_Dados
+Imports S9_Excecao.Excecoes.Validacao
+Imports S9_Funcoes.Funcoes.Financeiras_Matematicas
+Imports S9_Utilitarios_Dados
+
+''' <summary>
+''' The settlement of accounts on the receipt/payment screen. The accounts (Lista_Informacoes_Contas) add up to
+''' Total_Contas (their value less the taxes withheld); with the interest, fine, adjustment and less the discount
+''' they come to Total_Geral. What is paid (cash, tab account, credit in Linha; the cheques, card slips and
+''' installments of the sub-controllers; the customer's cheques and unidentified bank entries passed on) comes to
+''' Valor_Pago_Recebido_Calculado; Valor_Faltante is what is still missing and Troco the change. The interest, fine
+''' and discount a settlement date calls for follow the branch's grace period, fine and daily interest
+''' (Financeiras_Matematicas.Calcular_Valores_Juros_Multa_Desconto_Novo).
+''' </summary>
+Public Class Classe_Formas_Recebimento_Pagamento_v2
+    Inherits BindableBase
+
+    Private Shared ReadOnly Property Conexao As String
+        Get
+            Return Ambiente.Banco_Dados.Conexao_Shop9
+        End Get
+    End Property
+
+    Private _Juros, _Multa, _Desconto, _Ajuste As Decimal
+    Private _Juros_Calculado, _Multa_Calculado, _Desconto_Calculado As Decimal
+    Private _Data_Recebimento_Pagamento As Date? = Date.Today
+    Private _Data_Vencimento As Date?
+    Private WithEvents _Linha As New Financeiro_Formas_Recebimento_Pagamento_v2
+    Private WithEvents _Lista_Informacoes_Contas As ObservableCollection(Of Informacoes_Contas_Recebimento_Pagamento)
+
+    Public ReadOnly Property Tipo_Recebimento_Pagamento As Pagar_Receber
+    Public ReadOnly Property Tela_Origem As Tela_De_Origem
+    Public ReadOnly Property Configuracoes As Classe_Financeiro_Contas_Configuracoes_v2
+    Public ReadOnly Property Controlador_Cheques As Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2
+    Public ReadOnly Property Controlador_Cartoes As Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2
+    Public ReadOnly Property Controlador_Parcelamento As Classe_Formas_Recebimento_Pagamento_Parcela_v2
+
+    Public ReadOnly Property Detalhe_Cli_For As New Detalhes_Sub_Tabela(Of Cli_For, Financeiro_Formas_Recebimento_Pagamento_v2)(Conexao, "Codigo", "Nome", "Ordem")
+    Public ReadOnly Property Detalhe_Caixa As New Detalhes_Sub_Tabela(Of Caixas, Financeiro_Formas_Recebimento_Pagamento_v2)(Conexao, "Codigo", "Nome", "Ordem")
+    Public ReadOnly Property Detalhe_Plano_Contas3 As New Detalhes_Sub_Tabela(Of Plano_Contas3, Financeiro_Formas_Recebimento_Pagamento_v2)(Conexao, "Codigo", "Nome", "Ordem")
+    Public ReadOnly Property Detalhe_Conta_Bancaria As New Detalhes_Sub_Tabela(Of Contas_Bancarias, Financeiro_Formas_Recebimento_Pagamento_v2)(Conexao, "Codigo", "Nome", "Ordem")
+
+    ''' <summary>The customer's cheques and the unidentified bank entries passed on in this settlement.</summary>
+    Public ReadOnly Property Lista_Cheques_Cliente As New ObservableCollection(Of IFinanceiro_Contas)
+    Public ReadOnly Property Lista_Lancamentos_Nao_Identificados As New ObservableCollection(Of IFinanceiro_Contas)
+
+    ''' <summary>The interest, fine, discount or adjustment typed is to be shared among the accounts.</summary>
+    Public Property Permite_Rateio_Juros As Boolean
+    Public Property Permite_Rateio_Multa As Boolean
+    Public Property Permite_Rateio_Desconto As Boolean
+    Public Property Permite_Rateio_Ajuste As Boolean
+    ''' <summary>The change is kept as the customer's credit instead of being paid out.</summary>
+    Public Property Transforma_Troco_Em_Credito As Boolean
+    ''' <summary>The settlement was confirmed for less than the total, a new account being made of the rest.</summary>
+    Public Property Gerou_Parcial As Boolean
+
+    Public Sub New(Tipo_RecPag As Pagar_Receber, Tela_Origem As Tela_De_Origem,
+                   Optional Ordem_Cli_For As Integer = 0, Optional Ordem_Filial As Integer = 0, Optional Valor_Cobrado As Decimal = 0,
+                   Optional Lista_Informacoes_Contas As ObservableCollection(Of Informacoes_Contas_Recebimento_Pagamento) = Nothing)
+        Tipo_Recebimento_Pagamento = Tipo_RecPag
+        Me.Tela_Origem = Tela_Origem
+        Configuracoes = New Classe_Financeiro_Contas_Configuracoes_v2(Tipo_RecPag, Tela_Origem)
+        ' Without a database there are no stored settings: the defaults hold.
+        If Not String.IsNullOrWhiteSpace(Conexao) Then Configuracoes.Carregar_Configuracoes_Anteriores()
+        Controlador_Cheques = New Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2(Tipo_RecPag, Configuracoes.Permite_Cheque_Cliente) With {
+            .Cheques_Quantidade_Maxima = Configuracoes.Cheques_Quantidade_Maxima,
+            .Permite_Alterar_Intervalo = Configuracoes.Cheques_Permite_Alterar_Intervalo}
+        Controlador_Cartoes = New Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2(Tipo_RecPag)
+        Controlador_Parcelamento = New Classe_Formas_Recebimento_Pagamento_Parcela_v2(Tipo_RecPag)
+        For Each Lista In {Controlador_Cheques.Lista_Formas_Contas, Controlador_Cartoes.Lista_Formas_Contas, Controlador_Parcelamento.Lista_Formas_Contas}
+            AddHandler Lista.CollectionChanged, Sub() Avisar_Totais()
+        Next
+        AddHandler Lista_Cheques_Cliente.CollectionChanged, Sub() Avisar_Totais()
+        AddHandler Lista_Lancamentos_Nao_Identificados.CollectionChanged, Sub() Avisar_Totais()
+
+        _Lista_Informacoes_Contas = If(Lista_Informacoes_Contas, New ObservableCollection(Of Informacoes_Contas_Recebimento_Pagamento))
+        If Lista_Informacoes_Contas Is Nothing AndAlso Valor_Cobrado <> 0 Then
+            _Lista_Informacoes_Contas.Add(New Informacoes_Contas_Recebimento_Pagamento With {.Valor_Conta = Valor_Cobrado, .Ordem_Cli_For = Ordem_Cli_For})
+        End If
+        _Linha.Ordem_Cli_For = Ordem_Cli_For
+        _Linha.Ordem_Filial = Ordem_Filial
+        _Linha.Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipo_RecPag)
+        If Ordem_Cli_For <> 0 Then
+            Detalhe_Cli_For.Desabilita_Buscas = String.IsNullOrWhiteSpace(Conexao)
+            Detalhe_Cli_For.Valor_Salvar = Ordem_Cli_For
+            Detalhe_Cli_For.Desabilita_Buscas = False
+        End If
+    End Sub
+
+#Region "Contas"
+    Public Property Lista_Informacoes_Contas As ObservableCollection(Of Informacoes_Contas_Recebimento_Pagamento)
+        Get
+            Return _Lista_Informacoes_Contas
+        End Get
+        Set(value As ObservableCollection(Of Informacoes_Contas_Recebimento_Pagamento))
+            _Lista_Informacoes_Contas = value
+            Envia_Propriedade_Alterada("Lista_Informacoes_Contas")
+            Avisar_Totais()
+        End Set
+    End Property
+
+    Private Sub Contas_Alteradas() Handles _Lista_Informacoes_Contas.CollectionChanged
+        Avisar_Totais()
+    End Sub
+
+    ''' <summary>Settles the accounts given: each becomes an account of the list, by its total and due date.</summary>
+    Public Sub Insere_Conta_Forma_Pagamento(Contas As IEnumerable)
+        For Each Conta As IFinanceiro_Contas In Contas
+            _Lista_Informacoes_Contas.Add(New Informacoes_Contas_Recebimento_Pagamento With {
+                .Ordem_Conta = Conta.Ordem, .Ordem_Cli_For = Conta.Ordem_Cli_For,
+                .Valor_Conta = Conta.Valor_Total, .Data_Vencimento = Conta.Data_Vencimento})
+        Next
+        If Data_Vencimento Is Nothing AndAlso _Lista_Informacoes_Contas.Count > 0 Then Data_Vencimento = _Lista_Informacoes_Contas.Min(Function(C) C.Data_Vencimento)
+    End Sub
+
+    ''' <summary>How many customers/suppliers the accounts belong to.</summary>
+    Public ReadOnly Property Qtde_Cli_For_Contas As Integer
+        Get
+            Return If(_Lista_Informacoes_Contas Is Nothing, 0, _Lista_Informacoes_Contas.Select(Function(C) C.Ordem_Cli_For).Distinct().Count())
+        End Get
+    End Property
+
+    Public Sub Adiciona_Lista_Cheque_Cliente(Cheques As IEnumerable(Of IFinanceiro_Contas))
+        For Each Cheque In Cheques
+            If Not Lista_Cheques_Cliente.Contains(Cheque) Then Lista_Cheques_Cliente.Add(Cheque)
+        Next
+    End Sub
+
+    Public Sub Limpa_Lista_Cheque_Cliente()
+        Lista_Cheques_Cliente.Clear()
+    End Sub
+
+    Public Sub Adiciona_Lista_Lancamento(Lancamentos As IEnumerable(Of IFinanceiro_Contas))
+        For Each Lancamento In Lancamentos
+            If Not Lista_Lancamentos_Nao_Identificados.Contains(Lancamento) Then Lista_Lancamentos_Nao_Identificados.Add(Lancamento)
+        Next
+    End Sub
+
+    Public Sub Limpa_Lista_Lancamento()
+        Lista_Lancamentos_Nao_Identificados.Clear()
+    End Sub
+#End Region
+
+#Region "Valores"
+    ''' <summary>The amounts paid in cash, on the tab account and from credit.</summary>
+    Public ReadOnly Property Linha As Financeiro_Formas_Recebimento_Pagamento_v2
+        Get
+            Return _Linha
+        End Get
+    End Property
+
+    Private Sub Linha_Alterada() Handles _Linha.PropertyChanged
+        Avisar_Totais()
+    End Sub
+
+    Public Property Juros As Decimal
+        Get
+            Return _Juros
+        End Get
+        Set(value As Decimal)
+            _Juros = value
+            Avisar_Totais("Juros")
+        End Set
+    End Property
+
+    Public Property Multa As Decimal
+        Get
+            Return _Multa
+        End Get
+        Set(value As Decimal)
+            _Multa = value
+            Avisar_Totais("Multa")
+        End Set
+    End Property
+
+    Public Property Desconto As Decimal
+        Get
+            Return _Desconto
+        End Get
+        Set(value As Decimal)
+            _Desconto = value
+            Avisar_Totais("Desconto")
+        End Set
+    End Property
+
+    Public Property Ajuste As Decimal
+        Get
+            Return _Ajuste
+        End Get
+        Set(value As Decimal)
+            _Ajuste = value
+            Avisar_Totais("Ajuste")
+        End Set
+    End Property
+
+    ''' <summary>The interest, fine and discount the settlement date calls for (Atualiza_Juros_Multa_Desconto).</summary>
+    Public ReadOnly Property Juros_Calculado As Decimal
+        Get
+            Return _Juros_Calculado
+        End Get
+    End Property
+
+    Public ReadOnly Property Multa_Calculado As Decimal
+        Get
+            Return _Multa_Calculado
+        End Get
+    End Property
+
+    Public ReadOnly Property Desconto_Calculado As Decimal
+        Get
+            Return _Desconto_Calculado
+        End Get
+    End Property
+
+    ''' <summary>The accounts less the taxes withheld from them.</summary>
+    Public ReadOnly Property Total_Contas As Decimal
+        Get
+            If _Lista_Informacoes_Contas Is Nothing Then Return 0
+            Return _Lista_Informacoes_Contas.Sum(Function(C) C.Valor_Conta - C.Valor_Retencao)
+        End Get
+    End Property
+
+    ''' <summary>What is to be paid: the accounts with interest, fine and adjustment, less the discount.</summary>
+    Public ReadOnly Property Total_Geral As Decimal
+        Get
+            Return Total_Contas + _Juros + _Multa + _Ajuste - _Desconto
+        End Get
+    End Property
+
+    ''' <summary>Everything paid so far, in every form.</summary>
+    Public ReadOnly Property Valor_Pago_Recebido_Calculado As Decimal
+        Get
+            Return _Linha.Dinheiro_Valor + _Linha.Conta_Caderno_Valor + _Linha.Credito_Valor +
+                   Controlador_Cheques.Total + Controlador_Cartoes.Total + Controlador_Parcelamento.Total +
+                   Lista_Cheques_Cliente.Sum(Function(C) C.Valor_Total) + Lista_Lancamentos_Nao_Identificados.Sum(Function(C) C.Valor_Total)
+        End Get
+    End Property
+
+    ''' <summary>What is still to be paid (never below zero).</summary>
+    Public ReadOnly Property Valor_Faltante As Decimal
+        Get
+            Return Math.Max(Total_Geral - Valor_Pago_Recebido_Calculado, 0D)
+        End Get
+    End Property
+
+    ''' <summary>What was paid above the total (never below zero).</summary>
+    Public ReadOnly Property Troco As Decimal
+        Get
+            Return Math.Max(Valor_Pago_Recebido_Calculado - Total_Geral, 0D)
+        End Get
+    End Property
+
+    Private Sub Avisar_Totais(Optional Propriedade As String = Nothing)
+        If Propriedade IsNot Nothing Then Envia_Propriedade_Alterada(Propriedade)
+        For Each Nome In {"Total_Contas", "Total_Geral", "Valor_Pago_Recebido_Calculado", "Valor_Faltante", "Troco", "Qtde_Cli_For_Contas"}
+            Envia_Propriedade_Alterada(Nome)
+        Next
+    End Sub
+#End Region
+
+#Region "Juros, multa e desconto"
+    Public Property Data_Recebimento_Pagamento As Date?
+        Get
+            Return _Data_Recebimento_Pagamento
+        End Get
+        Set(value As Date?)
+            _Data_Recebimento_Pagamento = value
+            Envia_Propriedade_Alterada("Data_Recebimento_Pagamento")
+        End Set
+    End Property
+
+    ''' <summary>The due date shown (the accounts' earliest, or the only one's).</summary>
+    Public Property Data_Vencimento As Date?
+        Get
+            Return _Data_Vencimento
+        End Get
+        Set(value As Date?)
+            _Data_Vencimento = value
+            Envia_Propriedade_Alterada("Data_Vencimento")
+        End Set
+    End Property
+
+    Private Shared Function Parametro_Filial(Nome As String) As Decimal
+        Dim Filial = Ambiente.Filial_Atual.Instancia
+        If Filial Is Nothing Then Return 0
+        Dim Propriedade = Filial.GetType().GetProperty(Nome)
+        If Propriedade Is Nothing Then Return 0
+        Return CDec(If(Propriedade.GetValue(Filial, Nothing), 0))
+    End Function
+
+    ''' <summary>
+    ''' Works out, for the settlement date, the interest, fine and discount of every account into Juros_Calculado,
+    ''' Multa_Calculado and Desconto_Calculado: the rates given, or the branch's daily interest and fine (the
+    ''' discount has no default rate), within the branch's grace period. Aplicar_Valores puts them into Juros,
+    ''' Multa and Desconto; Somente_Se_Automatico does so only when the screen calculates them automatically.
+    ''' </summary>
+    Public Sub Atualiza_Juros_Multa_Desconto(Optional Perc_Juros As Decimal? = Nothing, Optional Perc_Multa As Decimal? = Nothing, Optional Perc_Desconto As Decimal? = Nothing,
+                                             Optional Aplicar_Valores As Boolean = True, Optional Somente_Se_Automatico As Boolean = False)
+        Dim Carencia = CInt(Parametro_Filial("Financeiro_Carencia"))
+        Dim Taxa_Juros = If(Perc_Juros, Parametro_Filial("Financeiro_Juros"))
+        Dim Taxa_Multa = If(Perc_Multa, Parametro_Filial("Financeiro_Multa"))
+        Dim Taxa_Desconto = If(Perc_Desconto, 0D)
+        Dim Soma_Juros, Soma_Multa, Soma_Desconto As Decimal
+        For Each Conta In If(_Lista_Informacoes_Contas, New ObservableCollection(Of Informacoes_Contas_Recebimento_Pagamento))
+            Dim D, J, M As Decimal
+            Calcular_Valores_Juros_Multa_Desconto_Novo(Conta.Valor_Conta - Conta.Valor_Retencao, Conta.Data_Vencimento, _Data_Recebimento_Pagamento, D, J, M,
+                                                       Carencia, Taxa_Multa, Taxa_Juros, Taxa_Desconto, 0, True, True, True)
+            Soma_Juros += J
+            Soma_Multa += M
+            Soma_Desconto += D
+        Next
+        _Juros_Calculado = Soma_Juros
+        _Multa_Calculado = Soma_Multa
+        _Desconto_Calculado = Soma_Desconto
+        Envia_Propriedade_Alterada("Juros_Calculado")
+        Envia_Propriedade_Alterada("Multa_Calculado")
+        Envia_Propriedade_Alterada("Desconto_Calculado")
+
+        If Aplicar_Valores AndAlso (Not Somente_Se_Automatico OrElse Configuracoes.Calcular_Desconto_Juros_Multa_Automaticamente) Then
+            Juros = Soma_Juros
+            Multa = Soma_Multa
+            Desconto = Soma_Desconto
+        End If
+    End Sub
+
+    ''' <summary>Settles today: the interest, fine and discount of today (when calculated automatically).</summary>
+    Public Sub Recebimento_Hoje()
+        Data_Recebimento_Pagamento = Date.Today
+        Atualiza_Juros_Multa_Desconto(Nothing, Nothing, Nothing, True, True)
+    End Sub
+
+    ''' <summary>Settles as on the due date: no interest nor fine.</summary>
+    Public Sub Recebimento_No_Vencimento()
+        Dim Vencimento = If(_Data_Vencimento, If(_Lista_Informacoes_Contas Is Nothing OrElse _Lista_Informacoes_Contas.Count = 0, Nothing,
+                                                 _Lista_Informacoes_Contas.Min(Function(C) C.Data_Vencimento)))
+        Data_Recebimento_Pagamento = If(Vencimento, Date.Today)
+        Atualiza_Juros_Multa_Desconto(Nothing, Nothing, Nothing, True, True)
+        Juros = 0
+        Multa = 0
+    End Sub
+
+    Public Sub Preenche_Valor_Padrao_Juros()
+        Juros = _Juros_Calculado
+    End Sub
+
+    Public Sub Preenche_Valor_Padrao_Multa()
+        Multa = _Multa_Calculado
+    End Sub
+
+    Public Sub Preenche_Valor_Padrao_Desconto()
+        Desconto = _Desconto_Calculado
+    End Sub
+
+    Private Sub Validar_Limite(Valor As Decimal, Limite_Percentual As Decimal, Campo As String)
+        If Valor <= 0 OrElse Total_Contas <= 0 Then Exit Sub
+        Dim Maximo = Math.Round(Total_Contas * Limite_Percentual / 100D, 2, MidpointRounding.AwayFromZero)
+        If Valor > Maximo Then
+            Throw New Valor_Fora_Limites(Campo, 0D, Maximo, "O valor de " & Campo.ToLower() & " não pode passar de " & Limite_Percentual.ToString("0.##") &
+                                         "% do valor das contas (R$ " & Maximo.ToString("#,##0.00") & ").")
+        End If
+    End Sub
+
+    ''' <summary>Raises Valor_Fora_Limites when the interest passes Limite_Percentual_Juros % of the accounts.</summary>
+    Public Sub Valida_Juros_Acima_Limite()
+        Validar_Limite(_Juros, Configuracoes.Limite_Percentual_Juros, "Juros")
+    End Sub
+
+    Public Sub Valida_Multa_Acima_Limite()
+        Validar_Limite(_Multa, Configuracoes.Limite_Percentual_Multa, "Multa")
+    End Sub
+
+    Public Sub Valida_Desconto_Acima_Limite()
+        Validar_Limite(_Desconto, Configuracoes.Limite_Percentual_Desconto, "Desconto")
+    End Sub
+#End Region
+
+#Region "Confirmação"
+    ''' <summary>
+    ''' Checks the settlement and closes its figures in Linha. With Validar: a register is needed for cash, the
+    ''' limits of interest, fine and discount hold, less than the total only where partial receipts are allowed
+    ''' (payments always), more than the total only as change from cash or where the screen allows it.
+    ''' </summary>
+    Public Sub Confirmar_Recebimento(Optional Validar As Boolean = True)
+        If Validar Then
+            If Total_Geral < 0 Then Throw New Campo_Incorreto("Desconto", "O desconto não pode ser maior que o valor das contas.")
+            If _Linha.Dinheiro_Valor > 0 AndAlso (Detalhe_Caixa.Valor_Salvar Is Nothing OrElse Val(Detalhe_Caixa.Valor_Salvar) = 0) Then
+                Throw New Campo_Obrigatorio_Branco("Caixa")
+            End If
+            Valida_Juros_Acima_Limite()
+            Valida_Multa_Acima_Limite()
+            Valida_Desconto_Acima_Limite()
+            If Valor_Pago_Recebido_Calculado <= 0 Then Throw New Campo_Obrigatorio_Branco("Valor", "Informe o valor " & If(Tipo_Recebimento_Pagamento = Pagar_Receber.Pagar, "pago.", "recebido."))
+            If Valor_Faltante > 0 AndAlso Tipo_Recebimento_Pagamento <> Pagar_Receber.Pagar AndAlso Not Configuracoes.Permite_Recebimento_Parcial Then
+                Throw New Campo_Incorreto("Valor", "O valor informado é menor que o valor da conta e esta tela não permite recebimento parcial.")
+            End If
+            Dim Permite_Maior = If(Tipo_Recebimento_Pagamento = Pagar_Receber.Pagar, Configuracoes.Permite_Pagamento_Maior_Que_Total, Configuracoes.Permite_Recebimento_Maior_Que_Total)
+            If Troco > 0 AndAlso Troco > _Linha.Dinheiro_Valor AndAlso Not Permite_Maior AndAlso Configuracoes.Nao_Permite_Troco_Forma_Pagamento_Diferente_Dinheiro Then
+                Throw New Campo_Incorreto("Valor", "O troco não pode passar do valor pago em dinheiro.")
+            End If
+        End If
+
+        _Linha.Ordem_Caixa = CInt(Val(If(Detalhe_Caixa.Valor_Salvar, 0)))
+        _Linha.Ordem_Cli_For = CInt(Val(If(Detalhe_Cli_For.Valor_Salvar, _Linha.Ordem_Cli_For)))
+        _Linha.Data = _Data_Recebimento_Pagamento
+        _Linha.Juros = _Juros
+        _Linha.Multa = _Multa
+        _Linha.Desconto = _Desconto
+        _Linha.Ajuste = _Ajuste
+        _Linha.Troco = Troco
+        _Linha.Valor_Total = Total_Geral
+    End Sub
+
+    ''' <summary>Checks the partial settlement: something must have been paid and something must be missing.</summary>
+    Public Sub Validar_Tela_Parcial()
+        If Valor_Pago_Recebido_Calculado <= 0 Then Throw New Campo_Obrigatorio_Branco("Valor")
+        If Valor_Faltante <= 0 Then Throw New Campo_Incorreto("Valor", "Não há valor restante para gerar uma nova conta.")
+    End Sub
+#End Region
+
+End Class

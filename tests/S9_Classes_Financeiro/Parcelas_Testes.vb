@@ -1,0 +1,60 @@
+Imports S9_Ambiente.Enumerador.Financeiro
+Imports S9_Classes
+Imports S9_Excecao.Excecoes.Validacao
+Imports Xunit
+
+Public Class Parcelas_Testes
+
+    <Fact>
+    Public Sub Cheques_Dividem_O_Valor_Com_Os_Centavos_Na_Primeira_E_Numeros_Seguidos()
+        Dim Cheques As New Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2(Pagar_Receber.Receber)
+        Cheques.Detalhe_Banco.Desabilita_Buscas = True
+        Cheques.Detalhe_Banco.Valor_Salvar = 7
+        Cheques.Valor = 100D
+        Cheques.Quantidade_Parcelas = 3
+        Cheques.Tipo_Intervalo = Unidade_Medida_Intervalo.Meses
+        Cheques.Intervalo_Parcelas = 1
+        Cheques.Data_Inicial = New Date(2026, 1, 31)
+        Cheques.Codigo_Cheque = "000098"
+
+        Cheques.Adicionar_Cheque()
+
+        Assert.Equal({33.34D, 33.33D, 33.33D}, Cheques.Lista_Formas_Contas.Select(Function(C) C.Valor).ToArray())
+        Assert.Equal({New Date(2026, 1, 31), New Date(2026, 2, 28), New Date(2026, 3, 31)}, Cheques.Lista_Formas_Contas.Select(Function(C) C.Data_Vencimento.Value).ToArray())
+        Assert.Equal({"000098", "000099", "000100"}, Cheques.Lista_Formas_Contas.Select(Function(C) C.Cheque_Numero).ToArray())
+        Assert.Equal(0D, Cheques.Valor)
+    End Sub
+
+    <Fact>
+    Public Sub Cheques_Alem_Do_Maximo_Sao_Recusados()
+        Dim Cheques As New Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2(Pagar_Receber.Receber) With {.Cheques_Quantidade_Maxima = 2}
+        Cheques.Detalhe_Banco.Desabilita_Buscas = True
+        Cheques.Detalhe_Banco.Valor_Salvar = 7
+        Cheques.Valor = 90D
+        Cheques.Quantidade_Parcelas = 3
+        Cheques.Codigo_Cheque = "1"
+        Assert.Throws(Of Valor_Fora_Limites)(Sub() Cheques.Adicionar_Cheque())
+        Assert.Empty(Cheques.Lista_Formas_Contas)
+    End Sub
+
+    <Fact>
+    Public Sub Cartao_Vence_Mes_A_Mes_A_Partir_Do_Mes_Seguinte_E_Debito_Em_Uma_Parcela()
+        Dim Cartoes As New Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2(Pagar_Receber.Receber)
+        Cartoes.Detalhe_Cartao.Desabilita_Buscas = True
+        Cartoes.Detalhe_Cartao.Valor_Salvar = 3
+        Cartoes.Tipo_Conta = Tipos_Conta.Cart_o_de_Cr_dito
+        Cartoes.Valor = 50D
+        Cartoes.Quantidade_Parcelas = 2
+        Cartoes.Data_Inicial = New Date(2026, 5, 10)
+        Cartoes.Adicionar_Cartao()
+        Assert.Equal({New Date(2026, 6, 10), New Date(2026, 7, 10)}, Cartoes.Lista_Formas_Contas.Select(Function(C) C.Data_Vencimento.Value).ToArray())
+
+        Cartoes.Tipo_Conta = Tipos_Conta.Cart_o_de_D_bito
+        Cartoes.Valor = 30D
+        Cartoes.Quantidade_Parcelas = 4
+        Cartoes.Adicionar_Cartao()
+        Assert.Equal(3, Cartoes.Lista_Formas_Contas.Count)
+        Assert.Equal(80D, Cartoes.Total)
+    End Sub
+
+End Class

@@ -1,0 +1,84 @@
+Imports System.Collections.ObjectModel
+Imports S9_Ambiente
+Imports S9_Ambiente.Enumerador.Financeiro
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports S9_Excecao.Excecoes.Validacao
+Imports Xunit
+
+Public Class Recebimento_Pagamento_Testes
+
+    Private Shared Function Conta(Valor As Decimal, Vencimento As Date, Optional Retencao As Decimal = 0) As Informacoes_Contas_Recebimento_Pagamento
+        Return New Informacoes_Contas_Recebimento_Pagamento With {.Valor_Conta = Valor, .Valor_Retencao = Retencao, .Data_Vencimento = Vencimento, .Ordem_Cli_For = 1}
+    End Function
+
+    Private Shared Function Recebimento(ParamArray Contas As Informacoes_Contas_Recebimento_Pagamento()) As Classe_Formas_Recebimento_Pagamento_v2
+        Return New Classe_Formas_Recebimento_Pagamento_v2(Pagar_Receber.Receber, Tela_De_Origem.Contas_A_Receber, 0, 0, 0,
+                                                          New ObservableCollection(Of Informacoes_Contas_Recebimento_Pagamento)(Contas))
+    End Function
+
+    <Fact>
+    Public Sub Total_Faltante_E_Troco_Seguem_O_Que_Foi_Pago()
+        ' 100 + 50 less 10 withheld, 5 of interest and 3 of discount: 142 to receive.
+        Dim Controlador = Recebimento(Conta(100D, Date.Today), Conta(50D, Date.Today, 10D))
+        Controlador.Juros = 5D
+        Controlador.Desconto = 3D
+        Assert.Equal(142D, Controlador.Total_Geral)
+
+        Controlador.Linha.Dinheiro_Valor = 100D
+        Assert.Equal(42D, Controlador.Valor_Faltante)
+        Assert.Equal(0D, Controlador.Troco)
+
+        Controlador.Adiciona_Lista_Cheque_Cliente({New Financeiro_Contas With {.Valor_Total = 50D}})
+        Assert.Equal(0D, Controlador.Valor_Faltante)
+        Assert.Equal(8D, Controlador.Troco)
+    End Sub
+
+    <Fact>
+    Public Sub Receber_Hoje_Cobra_Juros_E_Multa_Da_Filial_So_Com_Calculo_Automatico()
+        Dim Anterior = Ambiente.Filial_Atual.Instancia
+        Try
+            Ambiente.Filial_Atual.Instancia = New Filiais With {.Financeiro_Carencia = 2, .Financeiro_Juros = 0.5D, .Financeiro_Multa = 2D}
+            ' 10 days late: 5 % of interest and 2 % of fine on 200; the one still to fall due has none.
+            Dim Controlador = Recebimento(Conta(200D, Date.Today.AddDays(-10)), Conta(300D, Date.Today.AddDays(5)))
+
+            Controlador.Recebimento_Hoje()
+            Assert.Equal(10D, Controlador.Juros_Calculado)
+            Assert.Equal(4D, Controlador.Multa_Calculado)
+            Assert.Equal(0D, Controlador.Juros)
+
+            Controlador.Configuracoes.Calcular_Desconto_Juros_Multa_Automaticamente = True
+            Controlador.Recebimento_Hoje()
+            Assert.Equal(514D, Controlador.Total_Geral)
+
+            Controlador.Recebimento_No_Vencimento()
+            Assert.Equal(500D, Controlador.Total_Geral)
+        Finally
+            Ambiente.Filial_Atual.Instancia = Anterior
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Juros_Acima_Do_Limite_Da_Tela_E_Recusado()
+        Dim Controlador = Recebimento(Conta(1000D, Date.Today))
+        Controlador.Configuracoes.Limite_Percentual_Juros = 2D
+        Controlador.Juros = 20D
+        Controlador.Valida_Juros_Acima_Limite()
+
+        Controlador.Juros = 20.01D
+        Assert.Throws(Of Valor_Fora_Limites)(Sub() Controlador.Valida_Juros_Acima_Limite())
+    End Sub
+
+    <Fact>
+    Public Sub Recebimento_Parcial_So_Onde_A_Tela_Permite()
+        Dim Controlador = Recebimento(Conta(100D, Date.Today))
+        Controlador.Linha.Credito_Valor = 60D
+        Controlador.Configuracoes.Permite_Recebimento_Parcial = False
+        Assert.Throws(Of Campo_Incorreto)(Sub() Controlador.Confirmar_Recebimento(True))
+
+        Controlador.Configuracoes.Permite_Recebimento_Parcial = True
+        Controlador.Confirmar_Recebimento(True)
+        Assert.Equal(100D, Controlador.Linha.Valor_Total)
+    End Sub
+
+End Class
