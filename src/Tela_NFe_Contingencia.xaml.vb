@@ -41,7 +41,7 @@ Public Class Tela_NFe_Contingencia
 
     End Sub
 
-    Public Sub New(Tipo_Contingencia As NFe_Tipo_Emissao, Identificacao_Documento As Movimento.Identificacao_Documento)
+    Public Sub New(Tipo_Contingencia As NFe_Tipo_Emissao, Identificacao_Documento As Enumerador.Movimento.Identificacao_Documento)
 
         ' Esta chamada é exigida pelo designer.
         InitializeComponent()

@@ -36,4 +36,37 @@ Public Class NFe_Contingencia
         End Set
     End Property
 
+    ''' <summary>When the mode was chosen.</summary>
+    Private _Data As Date
+    Public Property Data As Date
+        Get
+            Return _Data
+        End Get
+        Set(value As Date)
+            SetProperty(_Data, value)
+        End Set
+    End Property
+
+    ''' <summary>"55" (NF-e) or "65" (NFC-e): the document the mode applies to.</summary>
+    Private _Modelo As String
+    Public Property Modelo As String
+        Get
+            Return _Modelo
+        End Get
+        Set(value As String)
+            SetProperty(_Modelo, value)
+        End Set
+    End Property
+
+    ''' <summary>The branch that issues in this mode.</summary>
+    Private _Ordem_Filial As Integer
+    Public Property Ordem_Filial As Integer
+        Get
+            Return _Ordem_Filial
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Filial, value)
+        End Set
+    End Property
+
 End Class

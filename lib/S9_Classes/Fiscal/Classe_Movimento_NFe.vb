@@ -1,0 +1,520 @@
+Imports System.Globalization
+Imports System.IO
+Imports System.Threading.Tasks
+Imports System.Xml.Linq
+Imports S9_Ambiente
+Imports S9_Ambiente.Enumerador.Movimento
+Imports S9_Ambiente.Enumerador.Movimento.NFe
+Imports S9_Classe_Dados
+Imports S9_Utilitarios_Dados
+
+''' <summary>
+''' The NF-e and NFC-e of the movements (table View_Movimento_Resumo_NFe: one row per note, with its access key, its
+''' situation, its protocols and its XML): the search of the notes of exits or of entries, the notes selected on the
+''' screen, the sending to the SEFAZ (Servico_NFe_SEFAZ), the query of a note, the export of its XML files, and the
+''' building of the note's XML (layout 4.00) and access key.
+''' </summary>
+Public Class Classe_Movimento_NFe
+    Inherits S9Classe_Dados(Of View_Movimento_Resumo_NFe)
+
+    Public Const Namespace_NFe As String = "http://www.portalfiscal.inf.br/nfe"
+
+    Public Event Consulta_WebService_Concluida()
+    Public Event Erro(Erro As Exception)
+    Public Event Chama_Tela_Data_Saida()
+    Public Event Terminou_Enviar()
+    Public Event Exibir_Tela_Observacoes(Controlador_Movimento As Classe_Movimento)
+
+    Private ReadOnly _Tipo_Movimento As Tipo_Movimento
+    Private ReadOnly _Identificacao_Documento As Identificacao_Documento
+    Private _Controlador_Movimento As Classe_Movimento
+    Private _Item_Selecionado As View_Movimento_Resumo_NFe
+    Private _Mensagem As String = ""
+    Private _Controlador_Filtro As Filtro_NFe
+    Private _Controlador_Permissoes As Permissoes_NFe
+    Private _RetconsSitNFe As Retorno_Consulta_Situacao
+
+    Public Sub New()
+        Me.New(Tipo_Movimento.Saida)
+    End Sub
+
+    ''' <summary>The notes of exits or of entries (the batch sending screen).</summary>
+    Public Sub New(Tipo As Tipo_Movimento)
+        MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+        _Tipo_Movimento = Tipo
+        _Identificacao_Documento = Identificacao_Documento.NFe
+    End Sub
+
+    ''' <summary>The note (NF-e or NFC-e) of the movement being edited on a movement screen.</summary>
+    Public Sub New(Controlador_Movimento As Classe_Movimento, Identificacao_Documento As Identificacao_Documento)
+        MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+        _Controlador_Movimento = Controlador_Movimento
+        _Identificacao_Documento = Identificacao_Documento
+        _Tipo_Movimento = If(Controlador_Movimento IsNot Nothing AndAlso Controlador_Movimento.Entrada_Saida_Enum = S9_Ambiente.Enumerador.Tipos_Operacao.Entrada, Tipo_Movimento.Entrada, Tipo_Movimento.Saida)
+    End Sub
+
+#Region "Propriedades"
+    Public ReadOnly Property Tipo_Movimento As Tipo_Movimento
+        Get
+            Return _Tipo_Movimento
+        End Get
+    End Property
+
+    Public ReadOnly Property Identificacao_Documento As Identificacao_Documento
+        Get
+            Return _Identificacao_Documento
+        End Get
+    End Property
+
+    ''' <summary>"65" for the NFC-e, "55" otherwise.</summary>
+    Public ReadOnly Property Modelo As String
+        Get
+            Return If(_Identificacao_Documento = Identificacao_Documento.NFCe, "65", "55")
+        End Get
+    End Property
+
+    ''' <summary>The movement of the note (the movement screen's, or the one Encontra_Movimento_Selecionado read).</summary>
+    Public Property Controlador_Movimento As Classe_Movimento
+        Get
+            Return _Controlador_Movimento
+        End Get
+        Set(value As Classe_Movimento)
+            _Controlador_Movimento = value
+        End Set
+    End Property
+
+    ''' <summary>The note the screen works on (the grid's current row).</summary>
+    Public Property Item_Selecionado As View_Movimento_Resumo_NFe
+        Get
+            Return _Item_Selecionado
+        End Get
+        Set(value As View_Movimento_Resumo_NFe)
+            _Item_Selecionado = value
+            Envia_Propriedade_Alterada("Item_Selecionado")
+        End Set
+    End Property
+
+    ''' <summary>The notes selected in the grid: sending, DANFE and e-mail act on them.</summary>
+    Public ReadOnly Property Lista_Selecionada As New List(Of View_Movimento_Resumo_NFe)
+
+    ''' <summary>What is being done now, for the wait screens.</summary>
+    Public Property Mensagem As String
+        Get
+            Return _Mensagem
+        End Get
+        Set(value As String)
+            _Mensagem = value
+            Envia_Propriedade_Alterada("Mensagem")
+        End Set
+    End Property
+
+    ''' <summary>The errors of the last sending, one line per note.</summary>
+    Public ReadOnly Property Lista_Erros As New System.Collections.ObjectModel.ObservableCollection(Of String)
+
+    ''' <summary>The date and time of exit the user gave for the notes being sent.</summary>
+    Public ReadOnly Property Dados_Hora_Saida_NFe As New Hora_Saida_NFe
+
+    ''' <summary>The last answer of the query of a note (Consultar_NFe_Selecionada).</summary>
+    Public Property RetconsSitNFe As Retorno_Consulta_Situacao
+        Get
+            Return _RetconsSitNFe
+        End Get
+        Set(value As Retorno_Consulta_Situacao)
+            _RetconsSitNFe = value
+            Envia_Propriedade_Alterada("RetconsSitNFe")
+        End Set
+    End Property
+
+    Public ReadOnly Property Controlador_Filtro As Filtro_NFe
+        Get
+            If _Controlador_Filtro Is Nothing Then _Controlador_Filtro = New Filtro_NFe(Conexao)
+            Return _Controlador_Filtro
+        End Get
+    End Property
+
+    Public ReadOnly Property Controlador_Permissoes As Permissoes_NFe
+        Get
+            If _Controlador_Permissoes Is Nothing Then _Controlador_Permissoes = New Permissoes_NFe(CInt(Ambiente.Usuario_Atual.Instancia.Ordem))
+            Return _Controlador_Permissoes
+        End Get
+    End Property
+#End Region
+
+#Region "Tipos"
+    ''' <summary>The filters of the search of notes.</summary>
+    Public Class Filtro_NFe
+        Inherits JaltaRio_Classe_Dados.BindableBase
+
+        Public Sub New(Conexao As String)
+            Detalhe_Cli_For = New Detalhes_Sub_Tabela(Of Cli_For)(Conexao, "Codigo", "Nome", "Ordem")
+        End Sub
+
+        Public Property Data_Inicio As Date?
+        Public Property Data_Fim As Date?
+        Public Property Detalhe_Cli_For As Detalhes_Sub_Tabela(Of Cli_For)
+        ''' <summary>Only the notes not yet authorised (to send) when set.</summary>
+        Public Property Somente_Pendentes As Boolean
+    End Class
+
+    ''' <summary>What the employee may do with the notes.</summary>
+    Public Class Permissoes_NFe
+        Inherits Permissoes
+
+        Public Sub New(Ordem_Funcionario As Integer)
+            MyBase.New("NFe", Ordem_Funcionario, "NFE_PODE_EMITIR", "NFE_PODE_EXPORTAR_XML_PROG_EXTERNO")
+        End Sub
+
+        Public ReadOnly Property NFE_PODE_EMITIR As Boolean
+            Get
+                Return Valor_Boolean("NFE_PODE_EMITIR")
+            End Get
+        End Property
+
+        Public ReadOnly Property NFE_PODE_EXPORTAR_XML_PROG_EXTERNO As Boolean
+            Get
+                Return Valor_Boolean("NFE_PODE_EXPORTAR_XML_PROG_EXTERNO")
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>The date and time of exit written in the notes (dhSaiEnt); Preenchido once the user answered.</summary>
+    Public Class Hora_Saida_NFe
+        Inherits JaltaRio_Classe_Dados.BindableBase
+
+        Public Property Preenchido As Boolean
+        Public Property Data_Saida_Sem_Hora As Date?
+        Public Property Hora_Saida As String = ""
+
+        ''' <summary>The date with the time (HH:mm) when both are given, else Nothing.</summary>
+        Public Function Data_Hora() As Date?
+            If Not Data_Saida_Sem_Hora.HasValue Then Return Nothing
+            Dim Hora As TimeSpan
+            If Not TimeSpan.TryParse(If(Hora_Saida, ""), Hora) Then Return Data_Saida_Sem_Hora.Value.Date
+            Return Data_Saida_Sem_Hora.Value.Date.Add(Hora)
+        End Function
+    End Class
+
+    ''' <summary>The answer of the query of a note: cStat (100 authorised, 101 cancelled, 110 denied ...) and xMotivo.</summary>
+    Public Class Retorno_Consulta_Situacao
+        Public Property cStat As Integer
+        Public Property xMotivo As String = ""
+        Public Property nProt As String = ""
+
+        ''' <summary>Reads a retConsSitNFe answer.</summary>
+        Public Shared Function Ler(XML As String) As Retorno_Consulta_Situacao
+            Dim Documento = XDocument.Parse(XML)
+            Dim Valor = Function(Nome As String) Documento.Descendants(XName.Get(Nome, Namespace_NFe)).Select(Function(E) E.Value).FirstOrDefault()
+            Return New Retorno_Consulta_Situacao With {.cStat = CInt(Val(Valor("cStat"))), .xMotivo = If(Valor("xMotivo"), ""), .nProt = If(Valor("nProt"), "")}
+        End Function
+    End Class
+#End Region
+
+#Region "Pesquisa"
+    ''' <summary>Searches the notes of the direction and model within the filters, newest first.</summary>
+    Public Sub Executa_Pesquisa_NFe()
+        Executa_Pesquisa(Monta_Query_Pro(Contexto_Lista), 1, True)
+    End Sub
+
+    Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
+        Dim Direcao As String = If(_Tipo_Movimento = Tipo_Movimento.Entrada, "E", "S")
+        Dim Modelo_Nota As String = Modelo
+        Dim Consulta = Contexto_Pesquisa.Set(Of View_Movimento_Resumo_NFe)().Where(Function(N) N.Tipo_Movimento = Direcao AndAlso N.Modelo = Modelo_Nota)
+        Dim F = Controlador_Filtro
+        If F.Data_Inicio.HasValue Then
+            Dim Inicio As Date = F.Data_Inicio.Value.Date
+            Consulta = Consulta.Where(Function(N) N.Data_Emissao >= Inicio)
+        End If
+        If F.Data_Fim.HasValue Then
+            Dim Fim As Date = F.Data_Fim.Value.Date.AddDays(1)
+            Consulta = Consulta.Where(Function(N) N.Data_Emissao < Fim)
+        End If
+        Dim Cli_For As Integer = CInt(Val(If(F.Detalhe_Cli_For.Valor_Salvar, 0)))
+        If Cli_For <> 0 Then Consulta = Consulta.Where(Function(N) N.Ordem_Cli_For = Cli_For)
+        If F.Somente_Pendentes Then Consulta = Consulta.Where(Function(N) N.Situacao Is Nothing OrElse N.Situacao = "" OrElse N.Situacao = "E")
+        Return Consulta.OrderByDescending(Function(N) N.Sequencia)
+    End Function
+
+    ''' <summary>Reads the note of the movement Ordem_Movimento (of the model of Identificacao) into Linha.</summary>
+    Public Overloads Function Acha1(Ordem_Movimento As Integer, Identificacao As Identificacao_Documento) As Boolean
+        Dim Modelo_Nota As String = If(Identificacao = Identificacao_Documento.NFCe, "65", "55")
+        Return Acha1(Function(N) N.Ordem_Movimento = Ordem_Movimento AndAlso N.Modelo = Modelo_Nota, Nothing, True)
+    End Function
+
+    ''' <summary>Reads the movement of the selected note into Controlador_Movimento.</summary>
+    Public Function Encontra_Movimento_Selecionado() As Task
+        Return Task.Run(Sub()
+                            If Item_Selecionado Is Nothing Then Throw New InvalidOperationException("Selecione uma NF-e.")
+                            Dim Controlador As Classe_Movimento = If(_Tipo_Movimento = Tipo_Movimento.Entrada,
+                                                                     CType(New Classe_Movimento_Entrada_Tela_Entrada(), Classe_Movimento),
+                                                                     New Classe_Movimento_Saida_Tela_Saida())
+                            If Not Controlador.Acha1(Item_Selecionado.Ordem_Movimento) Then Throw New InvalidOperationException("O movimento da NF-e não foi encontrado.")
+                            Controlador_Movimento = Controlador
+                        End Sub)
+    End Function
+#End Region
+
+#Region "SEFAZ"
+    ''' <summary>
+    ''' Sends the selected notes (or the current one) to the SEFAZ; Somente_Exportar only marks them as exported to an
+    ''' external program ("X") with their XML written. The errors go to Lista_Erros, one per note; Terminou_Enviar is
+    ''' raised at the end.
+    ''' </summary>
+    Public Function Enviar_NFe_Selecionadas(Somente_Exportar As Boolean, Pasta_Exportacao As String) As Task
+        Return Task.Run(Sub()
+                            Dim Notas = If(Lista_Selecionada.Count > 0, Lista_Selecionada.ToList(), If(Item_Selecionado Is Nothing, New List(Of View_Movimento_Resumo_NFe), New List(Of View_Movimento_Resumo_NFe) From {Item_Selecionado}))
+                            If Not Dados_Hora_Saida_NFe.Preenchido AndAlso Not Somente_Exportar Then RaiseEvent Chama_Tela_Data_Saida()
+                            For Each Nota In Notas
+                                Mensagem = "Enviando NF-e de sequência " & Nota.Sequencia
+                                Try
+                                    If Nota.Situacao = "A" Then Throw New InvalidOperationException("A NF-e já está autorizada.")
+                                    If String.IsNullOrEmpty(Nota.XML_NFe) Then Throw New S9_Excecao.Excecoes.NFe.Sem_XML_Para_Deserializar()
+                                    If Somente_Exportar Then
+                                        If Not String.IsNullOrEmpty(Pasta_Exportacao) Then File.WriteAllText(Path.Combine(Pasta_Exportacao, Nota.Chave_Acesso & "-nfe.xml"), Nota.XML_NFe)
+                                        Gravar_Situacao(Nota, "X", "Exportada para envio por programa externo.")
+                                    Else
+                                        Dim Resposta = New Servico_NFe_SEFAZ().Autorizar(Nota.XML_NFe, UF_Filial(), True)
+                                        Gravar_Situacao(Nota, "", Resposta)
+                                    End If
+                                Catch ex As Exception
+                                    Lista_Erros.Add("Sequência " & Nota.Sequencia & ": " & ex.Message)
+                                    RaiseEvent Erro(ex)
+                                End Try
+                            Next
+                            Mensagem = ""
+                            RaiseEvent Terminou_Enviar()
+                        End Sub)
+    End Function
+
+    ''' <summary>Asks the SEFAZ the situation of the selected note; RetconsSitNFe holds the answer.</summary>
+    Public Sub Consultar_NFe_Selecionada()
+        Try
+            If Item_Selecionado Is Nothing Then Throw New InvalidOperationException("Selecione uma NF-e.")
+            Mensagem = "Consultando NF-e"
+            RetconsSitNFe = Retorno_Consulta_Situacao.Ler(New Servico_NFe_SEFAZ().Consultar_Situacao(Item_Selecionado.Chave_Acesso, UF_Filial(), True))
+            Mensagem = RetconsSitNFe.cStat & " - " & RetconsSitNFe.xMotivo
+            RaiseEvent Consulta_WebService_Concluida()
+        Catch ex As Exception
+            Mensagem = ex.Message
+            RaiseEvent Erro(ex)
+        End Try
+    End Sub
+
+    ''' <summary>Saves a note refused by the SEFAZ with its answer, so it can be looked at (E-mail of the error).</summary>
+    Public Function Enviar_Documento_Com_Erro_Por_Email(Nota As View_Movimento_Resumo_NFe) As Task
+        Return Task.Run(Sub() Gravar_Situacao(Nota, "E", Nota.Mensagem_Retorno))
+    End Function
+
+    Private Sub Gravar_Situacao(Nota As View_Movimento_Resumo_NFe, Situacao As String, Mensagem_Retorno As String)
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Ordem As Integer = Nota.Ordem
+            Dim Gravada = Contexto.Set(Of View_Movimento_Resumo_NFe)().FirstOrDefault(Function(N) N.Ordem = Ordem)
+            If Gravada Is Nothing Then Exit Sub
+            Gravada.Situacao = Situacao
+            Gravada.Mensagem_Retorno = Mensagem_Retorno
+            Contexto.SaveChanges()
+        End Using
+        Nota.Situacao = Situacao
+        Nota.Mensagem_Retorno = Mensagem_Retorno
+    End Sub
+
+    Private Shared Function UF_Filial() As String
+        Dim Filial = Ambiente.Filial_Atual.Instancia
+        Return If(Filial Is Nothing, "", CStr(Filial.UF))
+    End Function
+#End Region
+
+#Region "XML"
+    ''' <summary>
+    ''' Writes the XML of the note of the movement (Controlador_Movimento) or of the selected note into the folder of the
+    ''' NF-e files chosen by the user: Suporte the note as sent, Distribuicao the note with its protocol,
+    ''' Distribuicao_Cancelamento the cancellation event. Returns the file written.
+    ''' </summary>
+    Public Function Exporta_XML(Tipo As Tipo_XML, Optional Pasta As String = Nothing) As String
+        Dim Nota As View_Movimento_Resumo_NFe = Item_Selecionado
+        If Nota Is Nothing AndAlso _Controlador_Movimento IsNot Nothing AndAlso Acha1(_Controlador_Movimento.Linha.Ordem, _Identificacao_Documento) Then Nota = Linha
+        If Nota Is Nothing Then Throw New InvalidOperationException("A nota do movimento não foi encontrada.")
+
+        Dim Conteudo As String
+        Dim Sufixo As String
+        Select Case Tipo
+            Case Tipo_XML.Distribuicao_Cancelamento, Tipo_XML.XML_Distribuicao_Cancelamento
+                If Nota.Situacao <> "C" OrElse String.IsNullOrEmpty(Nota.XML_Cancelamento) Then Throw New InvalidOperationException("A nota não está cancelada.")
+                Conteudo = Nota.XML_Cancelamento
+                Sufixo = "-procEventoNFe.xml"
+            Case Tipo_XML.Distribuicao, Tipo_XML.XML_Distribuicao
+                If String.IsNullOrEmpty(Nota.Protocolo_Autorizacao) Then Throw New InvalidOperationException("A nota não foi autorizada.")
+                Conteudo = Nota.XML_NFe
+                Sufixo = "-procNFe.xml"
+            Case Else
+                Conteudo = Nota.XML_NFe
+                Sufixo = "-nfe.xml"
+        End Select
+        If String.IsNullOrEmpty(Conteudo) Then Throw New S9_Excecao.Excecoes.NFe.Sem_XML_Para_Deserializar()
+
+        If String.IsNullOrEmpty(Pasta) Then
+            Using Dialogo As New System.Windows.Forms.FolderBrowserDialog With {.Description = "Pasta onde gravar o XML"}
+                If Dialogo.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Return ""
+                Pasta = Dialogo.SelectedPath
+            End Using
+        End If
+        Dim Arquivo As String = Path.Combine(Pasta, Nota.Chave_Acesso & Sufixo)
+        File.WriteAllText(Arquivo, Conteudo, Text.Encoding.UTF8)
+        Return Arquivo
+    End Function
+
+    ''' <summary>The IBGE code of a state ("SP" 35), used in the access key and the cUF of the note.</summary>
+    Public Shared Function Codigo_UF(UF As String) As Integer
+        Select Case If(UF, "").Trim().ToUpperInvariant()
+            Case "RO" : Return 11
+            Case "AC" : Return 12
+            Case "AM" : Return 13
+            Case "RR" : Return 14
+            Case "PA" : Return 15
+            Case "AP" : Return 16
+            Case "TO" : Return 17
+            Case "MA" : Return 21
+            Case "PI" : Return 22
+            Case "CE" : Return 23
+            Case "RN" : Return 24
+            Case "PB" : Return 25
+            Case "PE" : Return 26
+            Case "AL" : Return 27
+            Case "SE" : Return 28
+            Case "BA" : Return 29
+            Case "MG" : Return 31
+            Case "ES" : Return 32
+            Case "RJ" : Return 33
+            Case "SP" : Return 35
+            Case "PR" : Return 41
+            Case "SC" : Return 42
+            Case "RS" : Return 43
+            Case "MS" : Return 50
+            Case "MT" : Return 51
+            Case "GO" : Return 52
+            Case "DF" : Return 53
+        End Select
+        Throw New ArgumentException("Estado inválido: '" & UF & "'.")
+    End Function
+
+    ''' <summary>The check digit of the first 43 digits of an access key (modulo 11, weights 2 to 9 from the right).</summary>
+    Public Shared Function Digito_Verificador_Chave(Chave_43 As String) As Integer
+        Dim Soma As Integer = 0
+        Dim Peso As Integer = 2
+        For I = Chave_43.Length - 1 To 0 Step -1
+            Soma += CInt(Char.GetNumericValue(Chave_43(I))) * Peso
+            Peso = If(Peso = 9, 2, Peso + 1)
+        Next
+        Dim Resto As Integer = Soma Mod 11
+        Return If(Resto < 2, 0, 11 - Resto)
+    End Function
+
+    ''' <summary>
+    ''' The 44-digit access key: cUF, year and month of issue, CNPJ of the issuer, model, series, number, issuing type,
+    ''' numeric code and check digit.
+    ''' </summary>
+    Public Shared Function Gerar_Chave_Acesso(UF As String, Emissao As Date, CNPJ As String, Modelo As String, Serie As Integer,
+                                              Numero As Integer, Tipo_Emissao As NFe_Tipo_Emissao, Codigo_Numerico As Integer) As String
+        Dim Digitos As String = New String(If(CNPJ, "").Where(Function(C) Char.IsDigit(C)).ToArray())
+        If Digitos.Length <> 14 Then Throw New ArgumentException("O CNPJ do emitente deve ter 14 dígitos.")
+        Dim Chave As String = Codigo_UF(UF).ToString("00") & Emissao.ToString("yyMM") & Digitos & CInt(Val(Modelo)).ToString("00") &
+                              Serie.ToString("000") & Numero.ToString("000000000") & CInt(Tipo_Emissao).ToString() & Codigo_Numerico.ToString("00000000")
+        Return Chave & Digito_Verificador_Chave(Chave).ToString()
+    End Function
+
+    ''' <summary>
+    ''' Builds the XML of a note (layout 4.00, not signed): ide with the access key (written into Nota.Chave_Acesso),
+    ''' the issuer, the recipient (CPF or CNPJ), one det per item (value = quantity x unit price, discount by its
+    ''' percentage) and the ICMSTot totals of products, discounts and note.
+    ''' </summary>
+    Public Shared Function Montar_XML_NFe(Nota As View_Movimento_Resumo_NFe, UF_Emitente As String, CNPJ_Emitente As String, Nome_Emitente As String,
+                                          IE_Emitente As String, Destinatario As Cli_For, Itens As IEnumerable(Of View_Movimento_Prod_Serv),
+                                          Natureza_Operacao As String, CFOP As String, Tipo_Emissao As NFe_Tipo_Emissao, Codigo_Numerico As Integer,
+                                          Producao As Boolean) As XDocument
+        Dim N As XNamespace = Namespace_NFe
+        Dim Cultura = CultureInfo.InvariantCulture
+        Dim Valor2 = Function(V As Decimal) Math.Round(V, 2, MidpointRounding.AwayFromZero).ToString("0.00", Cultura)
+        Dim Emissao As Date = If(Nota.Data_Emissao, Date.Now)
+        Dim Chave As String = Gerar_Chave_Acesso(UF_Emitente, Emissao, CNPJ_Emitente, Nota.Modelo, CInt(Val(Nota.Serie)), Nota.Numero, Tipo_Emissao, Codigo_Numerico)
+        Nota.Chave_Acesso = Chave
+        Dim NFCe As Boolean = Nota.Modelo = "65"
+
+        Dim Detalhes As New List(Of XElement)
+        Dim Total_Produtos As Decimal = 0, Total_Desconto As Decimal = 0, Numero_Item As Integer = 0
+        For Each Item In Itens
+            Numero_Item += 1
+            Dim Valor_Produto As Decimal = Math.Round(Item.Quantidade * Item.Preco_Unitario, 2, MidpointRounding.AwayFromZero)
+            Dim Desconto As Decimal = Math.Round(Valor_Produto * Item.Desconto_Percentual / 100D, 2, MidpointRounding.AwayFromZero)
+            Total_Produtos += Valor_Produto
+            Total_Desconto += Desconto
+            Dim Produto As New XElement(N + "prod",
+                New XElement(N + "cProd", Item.Codigo),
+                New XElement(N + "cEAN", "SEM GTIN"),
+                New XElement(N + "xProd", Item.Nome),
+                New XElement(N + "CFOP", CFOP),
+                New XElement(N + "uCom", "UN"),
+                New XElement(N + "qCom", Item.Quantidade.ToString("0.0000", Cultura)),
+                New XElement(N + "vUnCom", Item.Preco_Unitario.ToString("0.00########", Cultura)),
+                New XElement(N + "vProd", Valor2(Valor_Produto)),
+                New XElement(N + "cEANTrib", "SEM GTIN"),
+                New XElement(N + "uTrib", "UN"),
+                New XElement(N + "qTrib", Item.Quantidade.ToString("0.0000", Cultura)),
+                New XElement(N + "vUnTrib", Item.Preco_Unitario.ToString("0.00########", Cultura)))
+            If Desconto > 0 Then Produto.Add(New XElement(N + "vDesc", Valor2(Desconto)))
+            Produto.Add(New XElement(N + "indTot", "1"))
+            Detalhes.Add(New XElement(N + "det", New XAttribute("nItem", Numero_Item), Produto))
+        Next
+        If Numero_Item = 0 Then Throw New InvalidOperationException("A nota não tem itens.")
+
+        Dim Ide As New XElement(N + "ide",
+            New XElement(N + "cUF", Codigo_UF(UF_Emitente)),
+            New XElement(N + "cNF", Codigo_Numerico.ToString("00000000")),
+            New XElement(N + "natOp", Natureza_Operacao),
+            New XElement(N + "mod", Nota.Modelo),
+            New XElement(N + "serie", CInt(Val(Nota.Serie))),
+            New XElement(N + "nNF", Nota.Numero),
+            New XElement(N + "dhEmi", Emissao.ToString("yyyy-MM-ddTHH:mm:sszzz", Cultura)),
+            New XElement(N + "tpNF", If(Nota.Tipo_Movimento = "E", "0", "1")),
+            New XElement(N + "idDest", "1"),
+            New XElement(N + "tpImp", If(NFCe, "4", "1")),
+            New XElement(N + "tpEmis", CInt(Tipo_Emissao)),
+            New XElement(N + "cDV", Chave.Substring(43)),
+            New XElement(N + "tpAmb", If(Producao, "1", "2")),
+            New XElement(N + "finNFe", "1"),
+            New XElement(N + "indFinal", If(NFCe, "1", "0")),
+            New XElement(N + "indPres", "1"),
+            New XElement(N + "procEmi", "0"),
+            New XElement(N + "verProc", Ambiente.Versao_Shop.Completa))
+
+        Dim Emitente As New XElement(N + "emit",
+            New XElement(N + "CNPJ", New String(CNPJ_Emitente.Where(Function(C) Char.IsDigit(C)).ToArray())),
+            New XElement(N + "xNome", Nome_Emitente),
+            New XElement(N + "IE", If(IE_Emitente, "")))
+
+        Dim Infnfe As New XElement(N + "infNFe", New XAttribute("Id", "NFe" & Chave), New XAttribute("versao", "4.00"), Ide, Emitente)
+        If Destinatario IsNot Nothing Then
+            Dim CNPJ_Dest As String = New String(If(Destinatario.CNPJ, "").Where(Function(C) Char.IsDigit(C)).ToArray())
+            Dim CPF_Dest As String = New String(If(Destinatario.CPF, "").Where(Function(C) Char.IsDigit(C)).ToArray())
+            Dim Destino As New XElement(N + "dest")
+            If CNPJ_Dest <> "" Then Destino.Add(New XElement(N + "CNPJ", CNPJ_Dest)) Else If CPF_Dest <> "" Then Destino.Add(New XElement(N + "CPF", CPF_Dest))
+            Destino.Add(New XElement(N + "xNome", Nota.Nome_Cli_For), New XElement(N + "indIEDest", "9"))
+            Infnfe.Add(Destino)
+        End If
+        Infnfe.Add(Detalhes)
+
+        Dim Total_Nota As Decimal = Total_Produtos - Total_Desconto
+        Nota.Valor_Total = Total_Nota
+        Infnfe.Add(New XElement(N + "total", New XElement(N + "ICMSTot",
+            New XElement(N + "vBC", "0.00"), New XElement(N + "vICMS", "0.00"), New XElement(N + "vICMSDeson", "0.00"),
+            New XElement(N + "vFCP", "0.00"), New XElement(N + "vBCST", "0.00"), New XElement(N + "vST", "0.00"),
+            New XElement(N + "vFCPST", "0.00"), New XElement(N + "vFCPSTRet", "0.00"),
+            New XElement(N + "vProd", Valor2(Total_Produtos)), New XElement(N + "vFrete", "0.00"), New XElement(N + "vSeg", "0.00"),
+            New XElement(N + "vDesc", Valor2(Total_Desconto)), New XElement(N + "vII", "0.00"), New XElement(N + "vIPI", "0.00"),
+            New XElement(N + "vIPIDevol", "0.00"), New XElement(N + "vPIS", "0.00"), New XElement(N + "vCOFINS", "0.00"),
+            New XElement(N + "vOutro", "0.00"), New XElement(N + "vNF", Valor2(Total_Nota)))))
+        Infnfe.Add(New XElement(N + "transp", New XElement(N + "modFrete", "9")))
+
+        Return New XDocument(New XDeclaration("1.0", "UTF-8", Nothing), New XElement(N + "NFe", Infnfe))
+    End Function
+#End Region
+
+End Class

@@ -1,0 +1,76 @@
+Imports S9_Ambiente
+Imports S9_Ambiente.Enumerador.Movimento
+Imports S9_Ambiente.Enumerador.Movimento.NFe
+Imports S9_Classe_Dados
+Imports S9_Excecao.Excecoes.Validacao
+
+''' <summary>
+''' The issuing mode of the NF-e or NFC-e of the current branch (table NFe_Contingencia): each row records a change of
+''' mode (Tipo_Contingencia, the tpEmis code: 1 normal, 2 FS, 5 FS-DA, 6 SVC-AN, 7 SVC-RS, 9 offline NFC-e) with its
+''' justification; the latest row of the branch and model is the mode in force.
+''' </summary>
+Public Class Classe_NFe_Contingencia
+    Inherits S9Classe_Dados(Of NFe_Contingencia)
+
+    Private ReadOnly _Identificacao_Documento As Identificacao_Documento
+
+    ''' <summary>Starts the change of mode of the NF-e (or, for NFCe, of the NFC-e) of the current branch.</summary>
+    Public Sub New(Identificacao_Documento As Identificacao_Documento)
+        MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+        _Identificacao_Documento = Identificacao_Documento
+        Nova_Linha()
+        Linha.Modelo = Modelo_Documento(Identificacao_Documento)
+        Linha.Ordem_Filial = Ordem_Filial_Atual()
+        Linha.Tipo_Contingencia = CStr(CInt(NFe_Tipo_Emissao.Normal))
+        Linha.Justificativa = ""
+    End Sub
+
+    Public ReadOnly Property Identificacao_Documento As Identificacao_Documento
+        Get
+            Return _Identificacao_Documento
+        End Get
+    End Property
+
+    ''' <summary>"65" for the NFC-e, "55" for the NF-e.</summary>
+    Public Shared Function Modelo_Documento(Identificacao_Documento As Identificacao_Documento) As String
+        Return If(Identificacao_Documento = Identificacao_Documento.NFCe, "65", "55")
+    End Function
+
+    Private Shared Function Ordem_Filial_Atual() As Integer
+        If Ambiente.Filial_Atual.Instancia Is Nothing Then Return 0
+        Return CInt(Ambiente.Filial_Atual.Instancia.Ordem)
+    End Function
+
+    ''' <summary>Validates the change (Validar) and writes it with the server's date.</summary>
+    Public Overrides Sub Gravar_Linha()
+        Validar(Linha)
+        Linha.Data = MSSQL_GetDate()
+        MyBase.Gravar_Linha()
+    End Sub
+
+    ''' <summary>
+    ''' A contingency mode needs a justification of 15 to 256 characters (the size the SEFAZ accepts for xJust); the
+    ''' return to normal issuing needs none.
+    ''' </summary>
+    Public Shared Sub Validar(Linha As NFe_Contingencia)
+        If CInt(Val(Linha.Tipo_Contingencia)) = NFe_Tipo_Emissao.Normal Then Exit Sub
+        Dim Texto As String = If(Linha.Justificativa, "").Trim()
+        If Texto = "" Then Throw New Campo_Obrigatorio_Branco("Justificativa", "Informe a justificativa da entrada em contingência.")
+        If Texto.Length < 15 Then Throw New Campo_Incorreto("Justificativa", "A justificativa deve ter ao menos 15 caracteres.")
+        If Texto.Length > 256 Then Throw New Tamanho_String_Maior_Que_Permitido("Justificativa", 256)
+        Linha.Justificativa = Texto
+    End Sub
+
+    ''' <summary>The mode in force for the document in the current branch: the latest change, or normal issuing.</summary>
+    Public Shared Function Tipo_Emissao_Atual(Identificacao_Documento As Identificacao_Documento) As NFe_Tipo_Emissao
+        Dim Modelo As String = Modelo_Documento(Identificacao_Documento)
+        Dim Filial As Integer = Ordem_Filial_Atual()
+        Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+            Dim Ultima = Contexto.Set(Of NFe_Contingencia)().Where(Function(C) C.Modelo = Modelo AndAlso C.Ordem_Filial = Filial).
+                OrderByDescending(Function(C) C.Ordem).FirstOrDefault()
+            If Ultima Is Nothing Then Return NFe_Tipo_Emissao.Normal
+            Return CType(CInt(Val(Ultima.Tipo_Contingencia)), NFe_Tipo_Emissao)
+        End Using
+    End Function
+
+End Class

@@ -1,0 +1,33 @@
+Imports S9_Ambiente.Enumerador
+
+''' <summary>
+''' A fiscal printer (ECF) as the sale screens and the fiscal menu drive it: its state, the coupon in progress, the
+''' cash drawer and the data of its fiscal memory.
+''' </summary>
+Public Interface IImpressorasFiscais
+
+    ''' <summary>The last state read from the printer.</summary>
+    Property Estado_Impressora As Fiscal_Estado_ECF
+
+    ''' <summary>The state as text, for messages.</summary>
+    ReadOnly Property Estado_Impressora_Valor As String
+
+    ''' <summary>Whether a fiscal coupon is open in the printer.</summary>
+    ReadOnly Property Cupom_Aberto As Boolean
+
+    ''' <summary>The counter of the last fiscal operation (COO).</summary>
+    ReadOnly Property COO As Integer
+
+    ReadOnly Property Data_Software_Basico As Date?
+
+    ReadOnly Property MFD_Adicional As String
+
+    ''' <summary>Whether the printer answers; Exibir_Mensagem tells the user when it does not.</summary>
+    Function Verifica_Comunicacao(Optional Exibir_Mensagem As Boolean = True) As Boolean
+
+    Sub Abre_Gaveta()
+
+    ''' <summary>Prints the lines in the management report Indice.</summary>
+    Sub Imprime_Gerencial(Indice As Integer, Linhas As IEnumerable(Of String))
+
+End Interface

@@ -1,0 +1,24 @@
+Imports S9_Ambiente.Enumerador.Movimento.NFe
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports S9_Excecao.Excecoes.Validacao
+Imports Xunit
+
+Public Class Contingencia_Testes
+
+    <Fact>
+    Public Sub Contingencia_Exige_Justificativa_De_15_A_256_Caracteres()
+        Dim Linha As New NFe_Contingencia With {.Tipo_Contingencia = CStr(CInt(NFe_Tipo_Emissao.SVC_AN)), .Justificativa = "  "}
+        Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Classe_NFe_Contingencia.Validar(Linha))
+        Linha.Justificativa = "sem internet"
+        Assert.Throws(Of Campo_Incorreto)(Sub() Classe_NFe_Contingencia.Validar(Linha))
+        Linha.Justificativa = New String("x"c, 257)
+        Assert.Throws(Of Tamanho_String_Maior_Que_Permitido)(Sub() Classe_NFe_Contingencia.Validar(Linha))
+        Linha.Justificativa = "  SEFAZ fora do ar desde as 10h  "
+        Classe_NFe_Contingencia.Validar(Linha)
+        Assert.Equal("SEFAZ fora do ar desde as 10h", Linha.Justificativa)
+        ' The return to normal issuing needs no justification.
+        Classe_NFe_Contingencia.Validar(New NFe_Contingencia With {.Tipo_Contingencia = "1"})
+    End Sub
+
+End Class

@@ -1,0 +1,58 @@
+Imports System.Xml.Linq
+Imports S9_Ambiente.Enumerador.Movimento.NFe
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports S9_Classes.Classe_Movimento_NFe
+Imports Xunit
+
+Public Class NFe_Testes
+
+    <Fact>
+    Public Sub Chave_De_Acesso_Tem_Digito_Modulo_11()
+        ' The example of the NF-e manual.
+        Assert.Equal(5, Digito_Verificador_Chave("5206043300991100250655012000000780026730161"))
+        Dim Chave = Gerar_Chave_Acesso("SP", New Date(2024, 3, 15), "12.345.678/0001-95", "55", 1, 1234, NFe_Tipo_Emissao.Normal, 87654321)
+        Assert.Equal(44, Chave.Length)
+        Assert.Equal("3524031234567800019555001000001234187654321", Chave.Substring(0, 43))
+        Assert.Equal(Digito_Verificador_Chave(Chave.Substring(0, 43)).ToString(), Chave.Substring(43))
+        Assert.Throws(Of ArgumentException)(Function() Gerar_Chave_Acesso("XX", Date.Today, "12345678000195", "55", 1, 1, NFe_Tipo_Emissao.Normal, 1))
+    End Sub
+
+    <Fact>
+    Public Sub XML_Da_Nota_Soma_Itens_E_Descontos()
+        Dim Nota As New View_Movimento_Resumo_NFe With {.Modelo = "55", .Serie = "1", .Numero = 10, .Tipo_Movimento = "S",
+                                                        .Data_Emissao = New Date(2024, 5, 2, 10, 0, 0), .Nome_Cli_For = "Cliente"}
+        Dim Itens = {New View_Movimento_Prod_Serv With {.Codigo = "A1", .Nome = "Caneta", .Quantidade = 3, .Preco_Unitario = 2.5D},
+                     New View_Movimento_Prod_Serv With {.Codigo = "B2", .Nome = "Caderno", .Quantidade = 2, .Preco_Unitario = 10D, .Desconto_Percentual = 10}}
+        Dim XML = Montar_XML_NFe(Nota, "RJ", "12345678000195", "Loja", "123", New Cli_For With {.CPF = "123.456.789-09"}, Itens,
+                                 "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, False)
+        Dim N As XNamespace = Namespace_NFe
+        Dim Valor = Function(Nome As String) XML.Descendants(N + Nome).First().Value
+
+        Assert.Equal("NFe" & Nota.Chave_Acesso, XML.Descendants(N + "infNFe").First().Attribute("Id").Value)
+        Assert.Equal("33", Valor("cUF"))
+        Assert.Equal("2", Valor("tpAmb"))
+        Assert.Equal("12345678909", Valor("CPF"))
+        Assert.Equal(2, XML.Descendants(N + "det").Count())
+        Assert.Equal("27.50", XML.Descendants(N + "ICMSTot").Elements(N + "vProd").First().Value)
+        Assert.Equal("2.00", XML.Descendants(N + "ICMSTot").Elements(N + "vDesc").First().Value)
+        Assert.Equal("25.50", Valor("vNF"))
+        Assert.Equal(25.5D, Nota.Valor_Total)
+        Assert.Throws(Of InvalidOperationException)(Function() Montar_XML_NFe(Nota, "RJ", "12345678000195", "Loja", "", Nothing, New View_Movimento_Prod_Serv() {},
+                                                                                "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, False))
+    End Sub
+
+    <Fact>
+    Public Sub Resposta_Da_Consulta_E_Hora_De_Saida()
+        Dim Resposta = Retorno_Consulta_Situacao.Ler("<retConsSitNFe xmlns=""http://www.portalfiscal.inf.br/nfe""><cStat>100</cStat><xMotivo>Autorizado o uso da NF-e</xMotivo>" &
+                                                     "<protNFe><infProt><nProt>135240000000001</nProt></infProt></protNFe></retConsSitNFe>")
+        Assert.Equal(100, Resposta.cStat)
+        Assert.Equal("135240000000001", Resposta.nProt)
+
+        Dim Saida As New Hora_Saida_NFe With {.Data_Saida_Sem_Hora = New Date(2024, 1, 5), .Hora_Saida = "14:30"}
+        Assert.Equal(New Date(2024, 1, 5, 14, 30, 0), Saida.Data_Hora().Value)
+        Saida.Hora_Saida = ""
+        Assert.Equal(New Date(2024, 1, 5), Saida.Data_Hora().Value)
+    End Sub
+
+End Class
