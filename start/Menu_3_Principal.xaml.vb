@@ -45,7 +45,6 @@ Public Class Menu_3_Principal
         Menu_Principal.Movimento.Items.Add(SubMenu_Movimento_Encomendas_Encomendas)
         Menu_Principal.Cadastros.Items.Add(SubMenu_Cad_ProdServ)
         Menu_Principal.Cadastros.Items.Add(SubMenu_Cad_Relatorios_CliFor_Cred_Cli)
-        Entrada(Menu_Principal.Cadastros, "Cidades", "Cidades", Function() New Tela_Cidades)
 
         Dim Item_Informacoes As New JaltaRioMenu_Principal_Item With {.Header = "Informações"}
         AddHandler Item_Informacoes.Click, Sub() Menu_Principal.Exibindo_Informacoes = True
@@ -60,6 +59,7 @@ Public Class Menu_3_Principal
 
         Menu_Principal.Items.Add(SubMenu_Relatorios)
         Entrada(SubMenu_Relatorios, "Plano de Contas", "Relatorio_Plano_Contas", Function() New Tela_Rel_Plano_Contas)
+        Entrada(SubMenu_Relatorios, "Resumo Geral", "Relatorio_Resumo_Geral", Function() New Tela_Rel_Resumo_Geral)
     End Sub
 
     Private Shared Function Controlador_Geral() As S9_Classes.Classe_Geral

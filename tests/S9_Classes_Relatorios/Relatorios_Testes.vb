@@ -38,4 +38,30 @@ Public Class Relatorios_Testes
         Assert.Equal("13,75", Modelo_Relatorio.Formatar(Modelo.Totais(Linhas)("Valor"), "N2"))
     End Sub
 
+    <Fact>
+    Public Sub Resumo_Geral_Soma_As_Vendas_De_Cada_Dia_Em_Ordem_De_Data()
+        Dim Vendas = {New Movimento With {.Data = #2026-03-02 15:00#, .Preco_Total_Prod = 100D, .Desconto_Total_Geral = 5D, .Preco_Final_Somado = 95D},
+                      New Movimento With {.Data = #2026-03-01 09:00#, .Preco_Total_Serv = 40D, .Acrescimo_Total_Serv = 2D, .Preco_Final_Somado = 42D},
+                      New Movimento With {.Data = #2026-03-02 08:00#, .Preco_Total_Prod = 10D, .Desconto_Total_Prod = 1D, .Preco_Final_Somado = 9D}}
+
+        Dim Dias = Classe_Resumo_Geral_Relatorio.Resumir(Vendas)
+
+        Assert.Equal({#2026-03-01#, #2026-03-02#}, Dias.Select(Function(D) D.Data))
+        Assert.Equal({1, 2}, Dias.Select(Function(D) D.Quantidade))
+        Assert.Equal({0D, 110D}, Dias.Select(Function(D) D.Produtos))
+        Assert.Equal({0D, 6D}, Dias.Select(Function(D) D.Descontos))
+        Assert.Equal({2D, 0D}, Dias.Select(Function(D) D.Acrescimos))
+        Assert.Equal({42D, 104D}, Dias.Select(Function(D) D.Total))
+    End Sub
+
+    <Fact>
+    Public Sub Resumo_Geral_Exige_As_Datas_E_Recusa_Data_Final_Anterior_A_Inicial()
+        Dim Resumo As New Classe_Resumo_Geral_Relatorio With {.Data_Inicial = Nothing}
+        Assert.Equal("Data Inicial", Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco)(Sub() Resumo.Valida_Preenchimento()).Nome_Campo)
+
+        Resumo.Data_Inicial = #2026-03-10#
+        Resumo.Data_Final = #2026-03-09#
+        Assert.Equal("Data Final", Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Incorreto)(Sub() Resumo.Valida_Preenchimento()).Nome_Campo)
+    End Sub
+
 End Class

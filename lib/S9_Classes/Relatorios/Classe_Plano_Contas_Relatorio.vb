@@ -28,14 +28,13 @@ Public Class Classe_Plano_Contas_Relatorio
             .Campo_Grupo = "Codigo_Plano_Contas1+Nome_Plano_Contas1+Codigo_Plano_Contas2+Nome_Plano_Contas2"}
         Layout.Coluna("Codigo", "Código").Coluna("Nome", "Nome").Coluna("Inativo", "Inativo")
         Layout.Cabecalho.Add(New Campo_Relatorio() With {.Text = Ambiente.Sistema.Nome_Empresa})
+        Relatorio.Aplica_Imagem(Layout.Imagem, Layout.Imagem.Location, Layout.Imagem.Size)
         Return Layout
     End Function
 
     ''' <summary>Opens the report of the accounts read by Pesquisar_Plano_Contas.</summary>
     Public Sub Abrir_Relatorio()
-        Dim Layout = Modelo()
-        Relatorio.Aplica_Imagem(Layout.Imagem, Layout.Imagem.Location, Layout.Imagem.Size)
-        Relatorio.Abrir(Lista, Layout)
+        Relatorio.Abrir(Lista, Modelo())
     End Sub
 
 End Class

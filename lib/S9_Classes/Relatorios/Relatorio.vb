@@ -15,8 +15,10 @@ Public Module Relatorio
 
     Private Const Pontos_Por_Polegada As Double = 96
 
-    ''' <summary>The control focused when the next report preview closes (the screen's print button).</summary>
-    Public Property Retorno_Foco As UIElement
+    ''' <summary>
+    ''' The control (UIElement) focused when the next report preview closes (the screen's print button).
+    ''' </summary>
+    Public Property Retorno_Foco As Object
 
     ''' <summary>
     ''' Prints the rows of Lista with the layout Modelo. Imprimir_Direto: sent to the printer without
@@ -169,9 +171,9 @@ Public Module Relatorio
 
     Private Sub Focar_Retorno()
         If Retorno_Foco Is Nothing Then Exit Sub
-        Dim Controle = Retorno_Foco
+        Dim Controle = TryCast(Retorno_Foco, UIElement)
         Retorno_Foco = Nothing
-        Controle.Focus()
+        If Controle IsNot Nothing Then Controle.Focus()
     End Sub
 
     ''' <summary>Puts the logo of the current branch in the picture of a report, at Location with Size (inches).</summary>

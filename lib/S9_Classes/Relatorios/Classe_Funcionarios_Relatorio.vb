@@ -1,0 +1,47 @@
+Imports S9_Ambiente
+Imports S9_Classe_Dados
+Imports S9_Utilitarios_Dados
+
+''' <summary>
+''' Report of the employees: all of them, or the one chosen in Detalhe_Funcionario, in name order,
+''' for the branch chosen in Detalhe_Filial (printed in the header).
+''' </summary>
+Public Class Classe_Funcionarios_Relatorio
+    Inherits S9Classe_Dados(Of Funcionarios)
+
+    Public Sub New()
+        MyBase.New(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+    End Sub
+
+    Public ReadOnly Property Detalhe_Funcionario As New Detalhes_Sub_Tabela(Of Funcionarios)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Apelido", "Ordem")
+    Public ReadOnly Property Detalhe_Filial As New Detalhes_Sub_Tabela(Of Filiais)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+
+    Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
+        Dim Ordem_Funcionario = CInt(If(Detalhe_Funcionario.Valor_Salvar, 0))
+        Return Contexto_Pesquisa.Set(Of Funcionarios)().
+            Where(Function(F) Ordem_Funcionario = 0 OrElse F.Ordem = Ordem_Funcionario).
+            OrderBy(Function(F) F.Nome)
+    End Function
+
+    ''' <summary>Reads the employees of the filters (Lista).</summary>
+    Public Sub Pesquisar_Funcionarios()
+        Executa_Pesquisa(Monta_Query_Pro(Contexto_Lista), 1, False, True)
+    End Sub
+
+    Public Function Modelo() As Modelo_Relatorio
+        Dim Layout As New Modelo_Relatorio("Relatório de Funcionários")
+        Layout.Coluna("Codigo", "Código").Coluna("Nome", "Nome").Coluna("Apelido", "Apelido").Coluna("Cargo", "Cargo").
+            Coluna("Cidade", "Cidade").Coluna("Estado", "UF").Coluna("Vendedor", "Vendedor").Coluna("Tecnico", "Técnico").Coluna("Inativo", "Inativo")
+        Layout.Cabecalho.Add(New Campo_Relatorio() With {.Text = Ambiente.Sistema.Nome_Empresa})
+        Layout.Filtro("Filial", Detalhe_Filial.Valor_Detalhe)
+        Layout.Filtro("Funcionário", Detalhe_Funcionario.Valor_Detalhe)
+        Relatorio.Aplica_Imagem(Layout.Imagem, Layout.Imagem.Location, Layout.Imagem.Size)
+        Return Layout
+    End Function
+
+    ''' <summary>Opens the report of the employees read by Pesquisar_Funcionarios.</summary>
+    Public Sub Abrir_Relatorios()
+        Relatorio.Abrir(Lista, Modelo())
+    End Sub
+
+End Class
