@@ -86,4 +86,104 @@ Public Class View_Movimento_Pesquisa
         End Set
     End Property
 
+    Private _Data As Date?
+    Public Property Data As Date?
+        Get
+            Return _Data
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data, value)
+        End Set
+    End Property
+
+    Private _Ordem_Cli_For As Integer
+    Public Property Ordem_Cli_For As Integer
+        Get
+            Return _Ordem_Cli_For
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Cli_For, value)
+        End Set
+    End Property
+
+    Private _Ordem_Operacao As Integer
+    Public Property Ordem_Operacao As Integer
+        Get
+            Return _Ordem_Operacao
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Operacao, value)
+        End Set
+    End Property
+
+    Private _Ordem_Vendedor1 As Integer
+    Public Property Ordem_Vendedor1 As Integer
+        Get
+            Return _Ordem_Vendedor1
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Vendedor1, value)
+        End Set
+    End Property
+
+    Private _Ordem_Tecnico1 As Integer
+    Public Property Ordem_Tecnico1 As Integer
+        Get
+            Return _Ordem_Tecnico1
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Tecnico1, value)
+        End Set
+    End Property
+
+    Private _Ordem_Filial As Integer
+    Public Property Ordem_Filial As Integer
+        Get
+            Return _Ordem_Filial
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Filial, value)
+        End Set
+    End Property
+
+    Private _Estoque_Efetivado As Boolean
+    Public Property Estoque_Efetivado As Boolean
+        Get
+            Return _Estoque_Efetivado
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Estoque_Efetivado, value)
+        End Set
+    End Property
+
+    Private _Financeiro_Efetivado As Boolean
+    Public Property Financeiro_Efetivado As Boolean
+        Get
+            Return _Financeiro_Efetivado
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Financeiro_Efetivado, value)
+        End Set
+    End Property
+
+    Private _Desefetivado As Boolean
+    Public Property Desefetivado As Boolean
+        Get
+            Return _Desefetivado
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Desefetivado, value)
+        End Set
+    End Property
+
+    Private _Modelo_Nota As String
+    Public Property Modelo_Nota As String
+        Get
+            Return _Modelo_Nota
+        End Get
+        Set(value As String)
+            SetProperty(_Modelo_Nota, value)
+        End Set
+    End Property
+
 End Class

@@ -11,11 +11,15 @@ Imports S9_Excecao.Excecoes.Validacao
 ''' </summary>
 Public MustInherit Class Classe_Movimento
     Inherits S9Classe_Dados(Of Movimento)
+    Implements IClasse_Dados_Busca_Simples
 
     Private _Tipo_Tela As S9_Ambiente.Enumerador.Movimento.Telas.Telas_Movimento
     Private _Movimento_Alterado As Boolean
     Private _Controlador_Operacoes As Classe_Operacoes_Movimento
     Private _Configuracoes_Movimento As Classe_Configuracoes_Tela_Saida
+    Private _Permissoes_Movimento As Classe_Movimento_Saidas_Permissoes_Func
+    Private _Controlador_Filtros As Classe_Configuracoes_Filtros_Movimento
+    Private _Texto_Pesquisa As String = ""
     Private _Controlador_Cli_For As Classe_Cli_For_Movimento
     Private _Controlador_Comissionado As Classe_Cli_For_Movimento
     Private _Controlador_Vendedor_1 As Classe_Funcionarios
@@ -153,9 +157,43 @@ Public MustInherit Class Classe_Movimento
         RaiseEvent Concluiu_Acha1_Cli_For()
     End Sub
 
+    ''' <summary>The current employee's permissions on the movement's screen.</summary>
+    Public ReadOnly Property Permissoes_Movimento As Classe_Movimento_Saidas_Permissoes_Func
+        Get
+            If _Permissoes_Movimento Is Nothing Then _Permissoes_Movimento = Criar_Permissoes()
+            Return _Permissoes_Movimento
+        End Get
+    End Property
+
+    Protected Overridable Function Criar_Permissoes() As Classe_Movimento_Saidas_Permissoes_Func
+        Return New Classe_Movimento_Saidas_Permissoes_Func
+    End Function
+
     Protected Overridable Function Criar_Controlador_Operacoes() As Classe_Operacoes_Movimento
         If Entrada_Saida_Enum = Tipos_Operacao.Entrada Then Return New Classe_Operacoes_Movimento_Entrada
         Return New Classe_Operacoes_Movimento_Saida
+    End Function
+#End Region
+
+#Region "Busca"
+    ''' <summary>The filters of the screen's movement search, read on first use.</summary>
+    Public ReadOnly Property Controlador_Filtros As Classe_Configuracoes_Filtros_Movimento
+        Get
+            If _Controlador_Filtros Is Nothing Then _Controlador_Filtros = New Classe_Configuracoes_Filtros_Movimento("Busca_" & _Tipo_Tela.ToString)
+            Return _Controlador_Filtros
+        End Get
+    End Property
+
+    ''' <summary>Searches the movements of the screen's direction whose number or person matches the text, within the filters.</summary>
+    Public Overloads Sub Pesquisar(Texto As String) Implements IClasse_Dados_Busca_Simples.Pesquisar
+        _Texto_Pesquisa = If(Texto, "")
+        MyBase.Pesquisar()
+    End Sub
+
+    Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
+        Dim Tipo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Entrada_Saida_Enum))
+        Dim Consulta = Contexto_Pesquisa.Set(Of View_Movimento_Pesquisa)().Where(Function(M) M.Tipo_Operacao = Tipo)
+        Return Controlador_Filtros.Filtrar(Consulta, _Texto_Pesquisa).OrderByDescending(Function(M) M.Data).ThenByDescending(Function(M) M.Ordem_Movimento)
     End Function
 #End Region
 

@@ -30,6 +30,10 @@ Public Class Classe_Movimento_Entrada_Tela_Entrada
         Return New Classe_Configuracoes_Tela_Entrada
     End Function
 
+    Protected Overrides Function Criar_Permissoes() As Classe_Movimento_Saidas_Permissoes_Func
+        Return New Classe_movimento_Entrada_Permissoes_Func
+    End Function
+
     Public Overrides ReadOnly Property Entrada_Saida_Enum As Tipos_Operacao
         Get
             Return Tipos_Operacao.Entrada

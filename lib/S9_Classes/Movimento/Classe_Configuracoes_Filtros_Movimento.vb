@@ -1,0 +1,359 @@
+Imports System.Runtime.CompilerServices
+Imports S9_Ambiente
+Imports S9_Classe_Dados
+Imports S9_Utilitarios_Dados
+
+''' <summary>
+''' The filters of a movement search (sales, purchases, service orders), kept per branch, user and
+''' screen: the period, the branch, customer/supplier, operation, seller and technician, the product,
+''' and which movements are shown (stock or money effected or not, undone ones). Limpar_Propriedades
+''' brings them back to the defaults; Salvar_Configuracoes keeps them for the next search.
+''' </summary>
+Public Class Classe_Configuracoes_Filtros_Movimento
+    Inherits Classe_Configuracoes_Filtros
+
+    Public ReadOnly Property Detalhe_Cli_For As New Detalhes_Sub_Tabela(Of Cli_For)(S9DbContext.Conexao, "Codigo", "Nome", "Ordem")
+    Public ReadOnly Property Detalhe_Operacao As New Detalhes_Sub_Tabela(Of Operacoes)(S9DbContext.Conexao, "Codigo", "Nome", "Ordem")
+    Public ReadOnly Property Detalhe_Vendedor As New Detalhes_Sub_Tabela(Of Funcionarios)(S9DbContext.Conexao, "Codigo", "Apelido", "Ordem")
+    Public ReadOnly Property Detalhe_Tecnico As New Detalhes_Sub_Tabela(Of Funcionarios)(S9DbContext.Conexao, "Codigo", "Apelido", "Ordem")
+    Public ReadOnly Property Detalhe_Filial As New Detalhes_Sub_Tabela(Of Filiais)(S9DbContext.Conexao, "Codigo", "Nome", "Ordem")
+
+    Public Sub New(Nome_Tela As String)
+        MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID, Ordem_De(Ambiente.Filial_Atual.Instancia), Ordem_De(Ambiente.Usuario_Atual.Instancia), Nome_Tela, "", True)
+        Carregar_Detalhes()
+    End Sub
+
+    Private Shared Function Ordem_De(Instancia As Object) As Integer
+        If Instancia Is Nothing Then Return 0
+        Return CInt(Instancia.Ordem)
+    End Function
+
+    Private Function Ler(Of T)(Padrao As T, <CallerMemberName> Optional Campo As String = Nothing) As T
+        Return Valor_Campo_Tipado(Campo, Padrao)
+    End Function
+
+    Private Function Ler_Data(<CallerMemberName> Optional Campo As String = Nothing) As Date?
+        Dim Valor = Valor_Campo(Campo)
+        Dim Data As Date
+        If Valor Is Nothing OrElse Not Date.TryParse(CStr(Valor), Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, Data) Then Return Nothing
+        Return Data
+    End Function
+
+    Private Sub Gravar(Valor As Object, <CallerMemberName> Optional Campo As String = Nothing)
+        Valor_Campo(Campo) = Valor
+    End Sub
+
+    Private Function Detalhes() As Dictionary(Of String, Detalhes_Sub_Tabela)
+        Return New Dictionary(Of String, Detalhes_Sub_Tabela) From {
+            {"Ordem_Cli_For", Detalhe_Cli_For}, {"Ordem_Operacao", Detalhe_Operacao}, {"Ordem_Vendedor", Detalhe_Vendedor},
+            {"Ordem_Tecnico", Detalhe_Tecnico}, {"Ordem_Filial_Filtro", Detalhe_Filial}}
+    End Function
+
+    Private Sub Carregar_Detalhes()
+        For Each D In Detalhes()
+            Dim Ordem = Valor_Campo_Tipado(D.Key, 0)
+            If Ordem = 0 Then D.Value.Inicializar() Else D.Value.Valor_Salvar = Ordem
+        Next
+    End Sub
+
+    ''' <summary>The key a code field holds (0 when empty).</summary>
+    Public Shared Function Ordem_Detalhe(Detalhe As Detalhes_Sub_Tabela) As Integer
+        If Detalhe.Valor_Salvar Is Nothing OrElse Not IsNumeric(Detalhe.Valor_Salvar) Then Return 0
+        Return CInt(Detalhe.Valor_Salvar)
+    End Function
+
+    ''' <summary>Keeps the filters (the code fields' keys included) for the next search.</summary>
+    Public Sub Salvar_Configuracoes()
+        For Each D In Detalhes()
+            Valor_Campo(D.Key) = Ordem_Detalhe(D.Value)
+        Next
+        Gravar_Lista_Sync()
+    End Sub
+
+    ''' <summary>Brings every filter back to its default: no period, no code, every movement shown.</summary>
+    Public Sub Limpar_Propriedades()
+        Data_Inicial = Nothing
+        Data_Final = Nothing
+        For Each D In Detalhes()
+            D.Value.Inicializar()
+        Next
+        Ordem_Filial = 0 : Ordem_Prod_Serv = 0 : Ordem_Cor = 0 : Ordem_Tamanho = 0 : Ordem_Movimento_Desconsiderar = 0
+        Estoque_Efetivado = True : Estoque_Nao_Efetivado = True
+        Financeiro_Efetivado = True : Financeiro_Nao_Efetivado = True
+        Desconsiderar_Saidas_Desefetivadas = False
+        Somente_NFe_NFCe_Cupom_Fiscal = False : Somente_Nota_Ao_Consumidor = False
+        Tipo_Normal = True : Tipo_Grade = True : Tipo_Lote = True : Tipo_Serie = True : Tipo_Edicao = True : Tipo_Servico = True
+        Tipo_Operacao_Pedido_Compra = False : Tipo_Operacao_Venda_Entrega_Futura = False
+    End Sub
+
+    ''' <summary>
+    ''' The movements of the search that meet the filters: Texto matches the number, the person's code
+    ''' or name.
+    ''' </summary>
+    Public Function Filtrar(Consulta As IQueryable(Of View_Movimento_Pesquisa), Texto As String) As IQueryable(Of View_Movimento_Pesquisa)
+        If Not String.IsNullOrWhiteSpace(Texto) Then
+            Dim T = Texto.Trim
+            Consulta = Consulta.Where(Function(M) M.Numero = T OrElse M.Codigo = T OrElse M.Nome.Contains(T))
+        End If
+        If Data_Inicial.HasValue Then
+            Dim Inicio = Data_Inicial.Value.Date
+            Consulta = Consulta.Where(Function(M) M.Data >= Inicio)
+        End If
+        If Data_Final.HasValue Then
+            Dim Fim = Data_Final.Value.Date.AddDays(1)
+            Consulta = Consulta.Where(Function(M) M.Data < Fim)
+        End If
+        Dim Cli_For = Ordem_Detalhe(Detalhe_Cli_For)
+        If Cli_For <> 0 Then Consulta = Consulta.Where(Function(M) M.Ordem_Cli_For = Cli_For)
+        Dim Operacao = Ordem_Detalhe(Detalhe_Operacao)
+        If Operacao <> 0 Then Consulta = Consulta.Where(Function(M) M.Ordem_Operacao = Operacao)
+        Dim Vendedor = Ordem_Detalhe(Detalhe_Vendedor)
+        If Vendedor <> 0 Then Consulta = Consulta.Where(Function(M) M.Ordem_Vendedor1 = Vendedor)
+        Dim Tecnico = Ordem_Detalhe(Detalhe_Tecnico)
+        If Tecnico <> 0 Then Consulta = Consulta.Where(Function(M) M.Ordem_Tecnico1 = Tecnico)
+        Dim Filial = If(Ordem_Filial <> 0, Ordem_Filial, Ordem_Detalhe(Detalhe_Filial))
+        If Filial <> 0 Then Consulta = Consulta.Where(Function(M) M.Ordem_Filial = Filial)
+        If Not Estoque_Efetivado Then Consulta = Consulta.Where(Function(M) Not M.Estoque_Efetivado)
+        If Not Estoque_Nao_Efetivado Then Consulta = Consulta.Where(Function(M) M.Estoque_Efetivado)
+        If Not Financeiro_Efetivado Then Consulta = Consulta.Where(Function(M) Not M.Financeiro_Efetivado)
+        If Not Financeiro_Nao_Efetivado Then Consulta = Consulta.Where(Function(M) M.Financeiro_Efetivado)
+        If Desconsiderar_Saidas_Desefetivadas Then Consulta = Consulta.Where(Function(M) Not M.Desefetivado)
+        Dim Desconsiderar = Ordem_Movimento_Desconsiderar
+        If Desconsiderar <> 0 Then Consulta = Consulta.Where(Function(M) M.Ordem_Movimento <> Desconsiderar)
+        Return Consulta
+    End Function
+
+    Public Property Data_Inicial As Date?
+        Get
+            Return Ler_Data()
+        End Get
+        Set(value As Date?)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Data_Final As Date?
+        Get
+            Return Ler_Data()
+        End Get
+        Set(value As Date?)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Ordem_Filial As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Ordem_Prod_Serv As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Ordem_Cor As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Ordem_Tamanho As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Ordem_Movimento_Desconsiderar As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property ULTIMO_LAYOUT_UTILIZADO As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Estoque_Efetivado As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Estoque_Nao_Efetivado As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Financeiro_Efetivado As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Financeiro_Nao_Efetivado As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Tipo_Normal As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Tipo_Grade As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Tipo_Lote As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Tipo_Serie As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Tipo_Edicao As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Tipo_Servico As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Desconsiderar_Saidas_Desefetivadas As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Somente_NFe_NFCe_Cupom_Fiscal As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Somente_Nota_Ao_Consumidor As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Tipo_Operacao_Pedido_Compra As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Tipo_Operacao_Venda_Entrega_Futura As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Habilita_Trocar_Efetivacao_Estoque As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Habilitar_Troca_Cli_For As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Habilitar_Troca_Operacao As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+End Class

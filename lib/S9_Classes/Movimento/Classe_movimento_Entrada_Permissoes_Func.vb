@@ -1,0 +1,15 @@
+''' <summary>
+''' The permissions of the current employee on the purchase (entry) screen.
+''' </summary>
+Public Class Classe_movimento_Entrada_Permissoes_Func
+    Inherits Classe_Movimento_Saidas_Permissoes_Func
+
+    Public Sub New()
+        MyBase.New("Entradas")
+    End Sub
+
+    Public Function ENTRADAS_PERMITE_NFE_CARTA_CORRECAO(Optional Mensagem As String = Nothing) As Boolean
+        Return Permitido(Mensagem IsNot Nothing, Mensagem)
+    End Function
+
+End Class
