@@ -152,7 +152,7 @@ Public Class Tela_Livro_Ponto
         If _Obrigar_Ponto = True Then
 
             'Mostra aviso sobre obrigatoriedade e efetua bloqueio
-            Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "Você não pode sair antes de informar um horário e gravar um registros.", , , False, "", Tamanhos_Dialogo_Modal.M, , , _UC_Lancar.B_Sair)
+            Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "Você não pode sair antes de informar um horário e gravar um registros.", , , False, "", Tamanhos_Dialogo_Modal.M, , _UC_Lancar.B_Sair)
             ' Cancelling here blocks closing from the header buttons. Window-level closes are
             ' handled in Janela_Responsavel_Closing.
             e.Cancelar = True
@@ -237,7 +237,7 @@ Public Class Tela_Livro_Ponto
             If Not Me.Tela_em_Si.IsEnabled Then Exit Sub
 
             'Exibe mensagem de aviso
-            Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "Você não pode sair antes de informar um horário e gravar um registro.", , , False, "", , , , _UC_Lancar.B_Sair)
+            Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "Você não pode sair antes de informar um horário e gravar um registro.", , , False, "", , , _UC_Lancar.B_Sair)
 
         End If
 

@@ -182,9 +182,17 @@ Public Class Detalhes_Sub_Tabela(Of T As Class, TAlvo)
 
     Private _Contexto_Cadastro As S9DbContext
 
+    ''' <summary>The context the register edits in (opened on first use).</summary>
+    Private ReadOnly Property Contexto_Cadastro As S9DbContext
+        Get
+            If _Contexto_Cadastro Is Nothing Then _Contexto_Cadastro = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID, Modelo:=Modelo)
+            Return _Contexto_Cadastro
+        End Get
+    End Property
+
     ''' <summary>
-    ''' Opens the basic register of T (Tela: UC_Cadastro_Basico_Inativo or a variant) over Tela_Raiz,
-    ''' to add and edit rows; closing it focuses Controle_Foco. Tamanho_Nome: the longest name;
+    ''' Opens the basic register of T (Tela: UC_Cadastro_Basico_Inativo or a variant) in its window
+    ''' (Tela_Cadastro_Basicos) over Tela_Raiz, to add and edit rows; closing it focuses Controle_Foco. Tamanho_Nome: the longest name;
     ''' Selecionar_Ao_Gravar: the row selected when saving becomes the chosen row; Largura: the
     ''' register's width (0: automatic).
     ''' </summary>
@@ -197,12 +205,13 @@ Public Class Detalhes_Sub_Tabela(Of T As Class, TAlvo)
         If Somente_Leitura OrElse Tela_Raiz Is Nothing OrElse Tela Is Nothing Then Exit Sub
 
         If _Contexto_Cadastro IsNot Nothing Then _Contexto_Cadastro.Dispose()
-        _Contexto_Cadastro = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID, Modelo:=Modelo)
+        _Contexto_Cadastro = Nothing
         If Largura > 0 Then Tela.Width = Largura
         Tela.DataContext = Me
+        Dim Janela As New Tela_Cadastro_Basicos(Tela)
 
         Dim Fechar As Action = Sub()
-                                   S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(Tela, 250, 0, True,
+                                   S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(Janela, 250, 0, True,
                                                                             Sub()
                                                                                 If _Contexto_Cadastro IsNot Nothing Then _Contexto_Cadastro.Dispose()
                                                                                 _Contexto_Cadastro = Nothing
@@ -215,11 +224,11 @@ Public Class Detalhes_Sub_Tabela(Of T As Class, TAlvo)
             AddHandler Registro.Fechou, Sub() Fechar()
         End If
 
-        S9_Funcoes.Modulo_Animacoes.Exibir_Tela(Tela, Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Nothing, New Thickness(100, 40, 100, 40))
+        S9_Funcoes.Modulo_Animacoes.Exibir_Tela(Janela, Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Nothing, New Thickness(100, 40, 100, 40))
     End Sub
 
     Private Function Listar_Cadastro() As IList Implements ICadastro_Basico.Listar_Cadastro
-        Return OrderBy.Aplicar(Filtrar(_Contexto_Cadastro.Set(Of T)(), Filtro), {New OrderBy(OrderBy.order.asc, Campo_Chave)}).ToList()
+        Return OrderBy.Aplicar(Filtrar(Contexto_Cadastro.Set(Of T)(), Filtro), {New OrderBy(OrderBy.order.asc, Campo_Chave)}).ToList()
     End Function
 
     ''' <summary>The greatest numeric code of the table plus one.</summary>
@@ -248,13 +257,14 @@ Public Class Detalhes_Sub_Tabela(Of T As Class, TAlvo)
 
     Private Sub Gravar_Cadastro(Linhas As IEnumerable) Implements ICadastro_Basico.Gravar_Cadastro
         For Each Linha As T In Linhas
-            If _Contexto_Cadastro.Entry(Linha).State = System.Data.Entity.EntityState.Detached Then _Contexto_Cadastro.Set(Of T)().Add(Linha)
+            If Contexto_Cadastro.Entry(Linha).State = System.Data.Entity.EntityState.Detached Then Contexto_Cadastro.Set(Of T)().Add(Linha)
         Next
-        _Contexto_Cadastro.SaveChanges()
+        Contexto_Cadastro.SaveChanges()
     End Sub
 
     Private Sub Escolher_Linha(Linha As Object) Implements ICadastro_Basico.Escolher_Linha
         Escolher(Linha)
+        Avisar_Selecao()
     End Sub
 
 #End Region

@@ -79,9 +79,11 @@ Public Class UC_Cadastro_Basico_Inativo
     End Sub
 
     ''' <summary>
-    ''' Lists the rows of Fonte for editing. Tamanho_Nome: the longest name accepted.
+    ''' Lists the rows of Fonte for editing. Tamanho_Nome: the longest name accepted; Tamanho_Codigo:
+    ''' the longest code (0: any).
     ''' </summary>
-    Public Sub Carregar(Fonte As ICadastro_Basico, Titulo As String, Tamanho_Nome As Integer, Selecionar_Ao_Gravar As Boolean)
+    Public Sub Carregar(Fonte As ICadastro_Basico, Titulo As String, Tamanho_Nome As Integer, Selecionar_Ao_Gravar As Boolean,
+                        Optional Tamanho_Codigo As Integer = 0)
         _Fonte = Fonte
         _Selecionar_Ao_Gravar = Selecionar_Ao_Gravar
         Botoes_Cabecalho.Titulo = Titulo
@@ -90,7 +92,9 @@ Public Class UC_Cadastro_Basico_Inativo
 
         _Linhas = New System.Collections.ObjectModel.ObservableCollection(Of Object)(Fonte.Listar_Cadastro().Cast(Of Object)())
         Lista.Columns.Clear()
-        Lista.Columns.Add(New DataGridTextColumn With {.Header = "Código", .Binding = New Data.Binding(Fonte.Campo_Chave)})
+        Dim Estilo_Codigo As New Style(GetType(TextBox))
+        If Tamanho_Codigo > 0 Then Estilo_Codigo.Setters.Add(New Setter(TextBox.MaxLengthProperty, Tamanho_Codigo))
+        Lista.Columns.Add(New DataGridTextColumn With {.Header = "Código", .Binding = New Data.Binding(Fonte.Campo_Chave), .EditingElementStyle = Estilo_Codigo})
         Dim Estilo_Nome As New Style(GetType(TextBox))
         If Tamanho_Nome > 0 Then Estilo_Nome.Setters.Add(New Setter(TextBox.MaxLengthProperty, Tamanho_Nome))
         Lista.Columns.Add(New DataGridTextColumn With {.Header = "Nome", .Binding = New Data.Binding(Fonte.Campo_Detalhe), .EditingElementStyle = Estilo_Nome, .Width = New DataGridLength(1, DataGridLengthUnitType.Star)})
