@@ -16,12 +16,12 @@ Public Class Cotacoes
         End Set
     End Property
 
-    Private _Cotacao As String
-    Public Property Cotacao As String
+    Private _Cotacao As Decimal
+    Public Property Cotacao As Decimal
         Get
             Return _Cotacao
         End Get
-        Set(value As String)
+        Set(value As Decimal)
             SetProperty(_Cotacao, value)
         End Set
     End Property

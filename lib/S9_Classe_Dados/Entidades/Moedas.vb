@@ -16,12 +16,12 @@ Public Class Moedas
         End Set
     End Property
 
-    Private _Codigo As String
-    Public Property Codigo As String
+    Private _Codigo As Integer
+    Public Property Codigo As Integer
         Get
             Return _Codigo
         End Get
-        Set(value As String)
+        Set(value As Integer)
             SetProperty(_Codigo, value)
         End Set
     End Property
