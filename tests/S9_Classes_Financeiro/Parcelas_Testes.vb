@@ -57,4 +57,20 @@ Public Class Parcelas_Testes
         Assert.Equal(80D, Cartoes.Total)
     End Sub
 
+    <Fact>
+    Public Sub Parcelamento_Segue_O_Prazo_Da_Configuracao_Sem_Passar_Dos_Dias_Maximos()
+        Dim Configuracoes As New Classe_Financeiro_Contas_Configuracoes_v2(Pagar_Receber.Receber, Tela_De_Origem.Contas_A_Receber) With {
+            .Parcelamento_Prazo = 15, .Parcelamento_Tipo_Parcelamento = Tipos_Conta.Boleto, .Parcelamento_Maxima_Dias = 40}
+        Dim Parcelamento As New Classe_Formas_Recebimento_Pagamento_Parcela_v2(Pagar_Receber.Receber) With {.Configuracoes = Configuracoes}
+        Parcelamento.Aplica_Valores_Padrao()
+        Parcelamento.Valor = 90D
+        Parcelamento.Quantidade_Parcelas = 3
+        Assert.Throws(Of Valor_Fora_Limites)(Sub() Parcelamento.Adiciona_Parcelamento())
+
+        Parcelamento.Quantidade_Parcelas = 2
+        Parcelamento.Adiciona_Parcelamento()
+        Assert.Equal({Date.Today.AddDays(15), Date.Today.AddDays(30)}, Parcelamento.Lista_Formas_Contas.Select(Function(P) P.Data_Vencimento.Value).ToArray())
+        Assert.All(Parcelamento.Lista_Formas_Contas, Sub(P) Assert.Equal(Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Boleto), P.Tipo))
+    End Sub
+
 End Class

@@ -166,4 +166,14 @@ Public Class Financeiro_Formas_Recebimento_Pagamento_Contas_v2
         End Set
     End Property
 
+    Private _Conta_Prevista As Boolean
+    Public Property Conta_Prevista As Boolean
+        Get
+            Return _Conta_Prevista
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Conta_Prevista, value)
+        End Set
+    End Property
+
 End Class

@@ -158,4 +158,24 @@ Public Class Financeiro_Formas_Recebimento_Pagamento_v2
         End Set
     End Property
 
+    Private _Vale_Valor As Decimal
+    Public Property Vale_Valor As Decimal
+        Get
+            Return _Vale_Valor
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Vale_Valor, value)
+        End Set
+    End Property
+
+    Private _Conta_Bancaria_Valor As Decimal
+    Public Property Conta_Bancaria_Valor As Decimal
+        Get
+            Return _Conta_Bancaria_Valor
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Conta_Bancaria_Valor, value)
+        End Set
+    End Property
+
 End Class

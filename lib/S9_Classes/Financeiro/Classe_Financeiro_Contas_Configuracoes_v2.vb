@@ -9,7 +9,7 @@ Imports S9_Utilitarios_Dados
 ''' The settings of a finance screen (Tela_Origem, payables or receivables), kept per branch by
 ''' Classe_Configuracoes_Filtros: which forms of payment it accepts, whether partial or larger payments, change
 ''' and its turning into credit are allowed, the limits of interest, fine and discount (percent of the accounts),
-''' cheque limits, and the level 3 accounts entries are posted to (Detalhe_Plano_Contas3_*). A setting never
+''' cheque, card and installment limits and defaults (0 days or installments: no limit), and the level 3 accounts entries are posted to (Detalhe_Plano_Contas3_*). A setting never
 ''' stored has its default. Carregar_Configuracoes_Anteriores reads the stored ones, Salvar_Configuracoes writes
 ''' them, Cancela_Alteracoes goes back to the ones last read or written.
 ''' </summary>
@@ -345,6 +345,114 @@ Public Class Classe_Financeiro_Contas_Configuracoes_v2
         End Get
         Set(value As Integer)
             Definir("Cheques_Prazo", value)
+        End Set
+    End Property
+
+    Public Property Cheques_Maxima_Dias As Integer
+        Get
+            Return CInt(Valor("Cheques_Maxima_Dias", 0))
+        End Get
+        Set(value As Integer)
+            Definir("Cheques_Maxima_Dias", value)
+        End Set
+    End Property
+
+    Public Property Cheques_Tipo_Intervalo As Unidade_Medida_Intervalo
+        Get
+            Return CType(CInt(Valor("Cheques_Tipo_Intervalo", CInt(Unidade_Medida_Intervalo.Dias))), Unidade_Medida_Intervalo)
+        End Get
+        Set(value As Unidade_Medida_Intervalo)
+            Definir("Cheques_Tipo_Intervalo", CInt(value))
+        End Set
+    End Property
+
+    Public Property Parcelamento_Maxima_Parcelas As Integer
+        Get
+            Return CInt(Valor("Parcelamento_Maxima_Parcelas", 12))
+        End Get
+        Set(value As Integer)
+            Definir("Parcelamento_Maxima_Parcelas", value)
+        End Set
+    End Property
+
+    Public Property Parcelamento_Maxima_Dias As Integer
+        Get
+            Return CInt(Valor("Parcelamento_Maxima_Dias", 0))
+        End Get
+        Set(value As Integer)
+            Definir("Parcelamento_Maxima_Dias", value)
+        End Set
+    End Property
+
+    Public Property Parcelamento_Prazo As Integer
+        Get
+            Return CInt(Valor("Parcelamento_Prazo", 30))
+        End Get
+        Set(value As Integer)
+            Definir("Parcelamento_Prazo", value)
+        End Set
+    End Property
+
+    Public Property Parcelamento_Tipo_Intervalo As Unidade_Medida_Intervalo
+        Get
+            Return CType(CInt(Valor("Parcelamento_Tipo_Intervalo", CInt(Unidade_Medida_Intervalo.Dias))), Unidade_Medida_Intervalo)
+        End Get
+        Set(value As Unidade_Medida_Intervalo)
+            Definir("Parcelamento_Tipo_Intervalo", CInt(value))
+        End Set
+    End Property
+
+    Public Property Parcelamento_Tipo_Parcelamento As Tipos_Conta
+        Get
+            Return CType(CInt(Valor("Parcelamento_Tipo_Parcelamento", CInt(Tipos_Conta.Carteira))), Tipos_Conta)
+        End Get
+        Set(value As Tipos_Conta)
+            Definir("Parcelamento_Tipo_Parcelamento", CInt(value))
+        End Set
+    End Property
+
+    Public Property Parcelamento_Permite_Alterar_Tipo_Parcelamento As Boolean
+        Get
+            Return CBool(Valor("Parcelamento_Permite_Alterar_Tipo_Parcelamento", True))
+        End Get
+        Set(value As Boolean)
+            Definir("Parcelamento_Permite_Alterar_Tipo_Parcelamento", value)
+        End Set
+    End Property
+
+    Public Property Parcelamento_Permite_Alterar_Intervalo As Boolean
+        Get
+            Return CBool(Valor("Parcelamento_Permite_Alterar_Intervalo", True))
+        End Get
+        Set(value As Boolean)
+            Definir("Parcelamento_Permite_Alterar_Intervalo", value)
+        End Set
+    End Property
+
+    Public Property Cartoes_Maxima_Parcelas As Integer
+        Get
+            Return CInt(Valor("Cartoes_Maxima_Parcelas", 12))
+        End Get
+        Set(value As Integer)
+            Definir("Cartoes_Maxima_Parcelas", value)
+        End Set
+    End Property
+
+    Public Property Exibe_Pontos_Fidelidade As Boolean
+        Get
+            Return CBool(Valor("Exibe_Pontos_Fidelidade", False))
+        End Get
+        Set(value As Boolean)
+            Definir("Exibe_Pontos_Fidelidade", value)
+        End Set
+    End Property
+
+    Public Property Permite_Rec_Prazo_Cliente_Atraso As Boolean
+        Get
+            Return CBool(Valor("Permite_Rec_Prazo_Cliente_Atraso", True))
+        End Get
+        Set(value As Boolean)
+            Definir("Permite_Rec_Prazo_Cliente_Atraso", value)
         End Set
     End Property
 

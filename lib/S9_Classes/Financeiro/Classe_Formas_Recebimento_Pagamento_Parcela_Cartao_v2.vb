@@ -57,7 +57,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2
     ''' </summary>
     Public Sub Adicionar_Cartao()
         If Tipo_Conta = Tipos_Conta.Cart_o_de_D_bito Then Quantidade_Parcelas = 1
-        Validar_Parcelas(Cartoes_Maxima_Parcelas)
+        Validar_Parcelas(If(Configuracoes Is Nothing, Cartoes_Maxima_Parcelas, Math.Min(Cartoes_Maxima_Parcelas, Configuracoes.Cartoes_Maxima_Parcelas)))
         If Detalhe_Cartao.Valor_Salvar Is Nothing OrElse Val(Detalhe_Cartao.Valor_Salvar) = 0 Then Throw New Campo_Obrigatorio_Branco("Cartão")
         If Cartao_Atual_Bloqueado Then Throw New Campo_Incorreto("Cartão", "Este tipo de cartão não é aceito aqui.")
 

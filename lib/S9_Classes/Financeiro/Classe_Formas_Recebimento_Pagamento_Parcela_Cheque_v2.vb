@@ -21,7 +21,6 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2
 
     Public ReadOnly Property Detalhe_Cliente As New Detalhes_Sub_Tabela(Of Cli_For, Financeiro_Formas_Recebimento_Pagamento_Contas_v2)(Conexao, "Codigo", "Nome", "Ordem")
     Public ReadOnly Property Detalhe_Banco As New Detalhes_Sub_Tabela(Of Bancos, Financeiro_Formas_Recebimento_Pagamento_Contas_v2)(Conexao, "Codigo", "Nome", "Ordem")
-    Public ReadOnly Property Detalhe_Conta_Bancaria As New Detalhes_Sub_Tabela(Of Contas_Bancarias, Financeiro_Formas_Recebimento_Pagamento_Contas_v2)(Conexao, "Codigo", "Nome", "Ordem")
 
     ''' <summary>The kind the cheques are entered as (cheque, pre-dated, on sight).</summary>
     Public Property Tipo_Conta As Tipos_Conta = Tipos_Conta.Cheque
@@ -48,12 +47,13 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2
     ''' <summary>
     ''' Adds the cheques typed: Valor divided into Quantidade_Parcelas cheques (one only when parcelling is not
     ''' allowed), numbered from Codigo_Cheque on. Raises Campo_Obrigatorio_Branco for a missing value, bank or
-    ''' number, Valor_Fora_Limites past Cheques_Quantidade_Maxima, Campo_Incorreto for a cheque not dated after
+    ''' number, Valor_Fora_Limites past the most cheques or days allowed (the settings', else Cheques_Quantidade_Maxima), Campo_Incorreto for a cheque not dated after
     ''' today when only pre-dated ones are accepted.
     ''' </summary>
     Public Sub Adicionar_Cheque()
         If Not Permite_Cheque_Parcelamento OrElse Permite_Apenas_Um_Cheque_Por_Vez OrElse Permite_Apenas_Cheques_A_Vista Then Quantidade_Parcelas = 1
-        Validar_Parcelas(Cheques_Quantidade_Maxima)
+        Validar_Parcelas(If(Configuracoes Is Nothing, Cheques_Quantidade_Maxima, Configuracoes.Cheques_Quantidade_Maxima),
+                         If(Configuracoes Is Nothing, 0, Configuracoes.Cheques_Maxima_Dias))
         If Detalhe_Banco.Valor_Salvar Is Nothing OrElse Val(Detalhe_Banco.Valor_Salvar) = 0 Then Throw New Campo_Obrigatorio_Branco("Banco")
         If String.IsNullOrWhiteSpace(Codigo_Cheque) Then Throw New Campo_Obrigatorio_Branco("Número do Cheque")
         If Cheques_Aceitar_Apenas_Pre_Datados AndAlso If(Data_Inicial, Date.Today).Date <= Date.Today Then

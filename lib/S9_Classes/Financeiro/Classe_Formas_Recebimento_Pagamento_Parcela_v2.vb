@@ -4,6 +4,7 @@ Imports S9_Ambiente
 Imports S9_Ambiente.Enumerador.Financeiro
 Imports S9_Classe_Dados
 Imports S9_Excecao.Excecoes.Validacao
+Imports S9_Utilitarios_Dados
 
 ''' <summary>
 ''' A form of payment paid in installments (cheques, cards, the installments of a receivable): Valor is divided
@@ -20,6 +21,13 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_v2
     Private _Data_Inicial As Date?
 
     Public ReadOnly Property Tipo_RecPag As Pagar_Receber
+    ''' <summary>The settings of the settlement screen (limits and defaults), when there is one.</summary>
+    Public Property Configuracoes As Classe_Financeiro_Contas_Configuracoes_v2
+    ''' <summary>The kind of account the installments of a receivable are made as (boleto, carnê, carteira ...).</summary>
+    Public Property Tipo_Parcelamento As Tipos_Conta = Tipos_Conta.Carteira
+    ''' <summary>The installments are forecast accounts (not yet due for real).</summary>
+    Public Property Conta_Prevista As Boolean
+    Public ReadOnly Property Detalhe_Conta_Bancaria As New Detalhes_Sub_Tabela(Of Contas_Bancarias, Financeiro_Formas_Recebimento_Pagamento_Contas_v2)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
     Private _Lista_Formas_Contas As ObservableCollection(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2) = New JaltaRio_Funcoes.JaltaRio.Async.AsyncObservableCollection(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)
 
     Public Sub New(Tipo_RecPag As Pagar_Receber)
@@ -105,13 +113,59 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_v2
 
     ''' <summary>
     ''' Checks what is being typed: a value above zero and at least one installment, no more than Maximo_Parcelas
-    ''' (0: no limit). Raises Campo_Obrigatorio_Branco or Valor_Fora_Limites.
+    ''' and the last one due no more than Maximo_Dias days from today (0: no limit). Raises Campo_Obrigatorio_Branco
+    ''' or Valor_Fora_Limites.
     ''' </summary>
-    Protected Sub Validar_Parcelas(Maximo_Parcelas As Integer)
+    Protected Sub Validar_Parcelas(Maximo_Parcelas As Integer, Optional Maximo_Dias As Integer = 0)
         If Valor <= 0 Then Throw New Campo_Obrigatorio_Branco("Valor")
         If Quantidade_Parcelas < 1 OrElse (Maximo_Parcelas > 0 AndAlso Quantidade_Parcelas > Maximo_Parcelas) Then
             Throw New Valor_Fora_Limites("Parcelas", 1, If(Maximo_Parcelas > 0, Maximo_Parcelas, Integer.MaxValue))
         End If
+        If Maximo_Dias > 0 AndAlso (Vencimento(Quantidade_Parcelas) - Date.Today).TotalDays > Maximo_Dias Then
+            Throw New Valor_Fora_Limites("Vencimento", Date.Today, Date.Today.AddDays(Maximo_Dias),
+                                         "A última parcela não pode vencer depois de " & Maximo_Dias & " dias.")
+        End If
+    End Sub
+
+    ''' <summary>The due date of installment Numero (1 and up).</summary>
+    Private Function Vencimento(Numero As Integer) As Date
+        Dim Primeira = If(Data_Inicial, Date.Today).Date
+        Return If(Tipo_Intervalo = Unidade_Medida_Intervalo.Meses,
+                  Primeira.AddMonths((Numero - 1) * Intervalo_Parcelas),
+                  Primeira.AddDays((Numero - 1) * Intervalo_Parcelas))
+    End Function
+
+    ''' <summary>
+    ''' Takes the installment defaults of the settings: the interval and its unit, the kind of account, and the
+    ''' first installment due one interval from today.
+    ''' </summary>
+    Public Sub Aplica_Valores_Padrao()
+        If Configuracoes Is Nothing Then Exit Sub
+        Intervalo_Parcelas = Configuracoes.Parcelamento_Prazo
+        Tipo_Intervalo = Configuracoes.Parcelamento_Tipo_Intervalo
+        Tipo_Parcelamento = Configuracoes.Parcelamento_Tipo_Parcelamento
+        Data_Inicial = If(Tipo_Intervalo = Unidade_Medida_Intervalo.Meses, Date.Today.AddMonths(Intervalo_Parcelas), Date.Today.AddDays(Intervalo_Parcelas))
+        Envia_Propriedade_Alterada("Tipo_Parcelamento")
+    End Sub
+
+    ''' <summary>Raises Campo_Incorreto (field Valor) unless there is a value above zero to divide.</summary>
+    Public Sub Validar_Valor_Parcelamento()
+        If Valor <= 0 Then Throw New Campo_Incorreto("Valor", "Informe o valor a parcelar.")
+    End Sub
+
+    ''' <summary>
+    ''' Adds the installments of a receivable: Valor in Quantidade_Parcelas accounts of the kind Tipo_Parcelamento,
+    ''' within the most installments and days of the settings, on the bank account chosen, forecast when
+    ''' Conta_Prevista.
+    ''' </summary>
+    Public Sub Adiciona_Parcelamento()
+        Validar_Parcelas(If(Configuracoes Is Nothing, 0, Configuracoes.Parcelamento_Maxima_Parcelas),
+                         If(Configuracoes Is Nothing, 0, Configuracoes.Parcelamento_Maxima_Dias))
+        For Each Parcela In Gerar_Parcelas(Tipo_Parcelamento)
+            Parcela.Conta_Prevista = Conta_Prevista
+            Parcela.Ordem_Conta_Bancaria = CInt(Val(If(Detalhe_Conta_Bancaria.Valor_Salvar, 0)))
+        Next
+        Limpar_Propriedades()
     End Sub
 
     ''' <summary>
@@ -123,17 +177,13 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_v2
     Protected Function Gerar_Parcelas(Tipo As System.Enum) As List(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)
         Dim Quantidade = Math.Max(Quantidade_Parcelas, 1)
         Dim Valor_Parcela = Math.Floor(Valor * 100D / Quantidade) / 100D
-        Dim Primeira = If(Data_Inicial, Date.Today).Date
         Dim Geradas As New List(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)
         For Numero = 1 To Quantidade
-            Dim Vencimento = If(Tipo_Intervalo = Unidade_Medida_Intervalo.Meses,
-                                Primeira.AddMonths((Numero - 1) * Intervalo_Parcelas),
-                                Primeira.AddDays((Numero - 1) * Intervalo_Parcelas))
             Geradas.Add(New Financeiro_Formas_Recebimento_Pagamento_Contas_v2 With {
                 .Tipo = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipo),
                 .Numero_Parcela = Numero,
                 .Quantidade_Parcelas = Quantidade,
-                .Data_Vencimento = Vencimento,
+                .Data_Vencimento = Vencimento(Numero),
                 .Valor = If(Numero = 1, Valor - Valor_Parcela * (Quantidade - 1), Valor_Parcela)})
         Next
         For Each Parcela In Geradas

@@ -71,6 +71,9 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
             .Permite_Alterar_Intervalo = Configuracoes.Cheques_Permite_Alterar_Intervalo}
         Controlador_Cartoes = New Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2(Tipo_RecPag)
         Controlador_Parcelamento = New Classe_Formas_Recebimento_Pagamento_Parcela_v2(Tipo_RecPag)
+        Controlador_Cheques.Configuracoes = Configuracoes
+        Controlador_Cartoes.Configuracoes = Configuracoes
+        Controlador_Parcelamento.Configuracoes = Configuracoes
         For Each Lista In {Controlador_Cheques.Lista_Formas_Contas, Controlador_Cartoes.Lista_Formas_Contas, Controlador_Parcelamento.Lista_Formas_Contas}
             AddHandler Lista.CollectionChanged, Sub() Avisar_Totais()
         Next
@@ -140,13 +143,23 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
         Next
     End Sub
 
+    ''' <summary>Clears the register chosen (the screen then takes the employee's default one).</summary>
+    Public Sub Inicializar_Detalhe_Caixa()
+        Detalhe_Caixa.Inicializar()
+    End Sub
+
+    ''' <summary>Clears the customer/supplier chosen.</summary>
+    Public Sub Inicializar_Detalhe_Cli_For()
+        Detalhe_Cli_For.Inicializar()
+    End Sub
+
     Public Sub Limpa_Lista_Lancamento()
         Lista_Lancamentos_Nao_Identificados.Clear()
     End Sub
 #End Region
 
 #Region "Valores"
-    ''' <summary>The amounts paid in cash, on the tab account and from credit.</summary>
+    ''' <summary>The amounts paid in cash, on the tab account, from credit, by voucher and to the bank account.</summary>
     Public ReadOnly Property Linha As Financeiro_Formas_Recebimento_Pagamento_v2
         Get
             Return _Linha
@@ -234,7 +247,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     ''' <summary>Everything paid so far, in every form.</summary>
     Public ReadOnly Property Valor_Pago_Recebido_Calculado As Decimal
         Get
-            Return _Linha.Dinheiro_Valor + _Linha.Conta_Caderno_Valor + _Linha.Credito_Valor +
+            Return _Linha.Dinheiro_Valor + _Linha.Conta_Caderno_Valor + _Linha.Credito_Valor + _Linha.Vale_Valor + _Linha.Conta_Bancaria_Valor +
                    Controlador_Cheques.Total + Controlador_Cartoes.Total + Controlador_Parcelamento.Total +
                    Lista_Cheques_Cliente.Sum(Function(C) C.Valor_Total) + Lista_Lancamentos_Nao_Identificados.Sum(Function(C) C.Valor_Total)
         End Get
