@@ -56,12 +56,11 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Escritorio, "Licenças", "Licencas", Function() If(Ambiente.Fiscal.Geral.Executando_Fiscal, New Tela_Licencas_Fiscal, New Tela_Licencas))
         Entrada(Menu_Principal.Escritorio, "Liberação Corporate Plus", "Liberacao_Corporate_Plus", Function() If(Ambiente.Fiscal.Geral.Executando_Fiscal, New Tela_Informar_Codigo_Liberacao_Corporate_Plus_Fiscal, New Tela_Informar_Codigo_Liberacao_Corporate_Plus))
         Entrada(Menu_Principal.Escritorio, "Usuários Ativos", "Usuarios_Ativos", Function() If(Ambiente.Fiscal.Geral.Executando_Fiscal, New Tela_Usuarios_Ativos_Fiscal, New Tela_Usuarios_Ativos))
-        Entrada(Menu_Principal.Movimento, "NF-e: Contingência SVC-AN", "NFe_Contingencia", Function() New Tela_NFe_Contingencia(S9_Ambiente.Enumerador.Movimento.NFe.NFe_Tipo_Emissao.SVC_AN, S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe))
-        Entrada(Menu_Principal.Movimento, "NF-e: Emissão Normal", "NFe_Contingencia", Function() New Tela_NFe_Contingencia(S9_Ambiente.Enumerador.Movimento.NFe.NFe_Tipo_Emissao.Normal, S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe))
 
         Menu_Principal.Items.Add(SubMenu_Relatorios)
         Entrada(SubMenu_Relatorios, "Plano de Contas", "Relatorio_Plano_Contas", Function() New Tela_Rel_Plano_Contas)
         Entrada(SubMenu_Relatorios, "Resumo Geral", "Relatorio_Resumo_Geral", Function() New Tela_Rel_Resumo_Geral)
+        Entrada(SubMenu_Relatorios, "Vendas em Várias Filiais", "Relatorio_Vendas_Varias_Filiais", Function() New Tela_Rel_Vendas_Varias_Filiais)
     End Sub
 
     Private Shared Function Controlador_Geral() As S9_Classes.Classe_Geral

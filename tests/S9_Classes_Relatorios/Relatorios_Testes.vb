@@ -64,4 +64,32 @@ Public Class Relatorios_Testes
         Assert.Equal("Data Final", Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Incorreto)(Sub() Resumo.Valida_Preenchimento()).Nome_Campo)
     End Sub
 
+    <Fact>
+    Public Sub Vendas_Varias_Filiais_Poe_Cada_Filial_Na_Sua_Coluna_E_Deixa_Servicos_E_Itens_Excluidos_De_Fora()
+        Dim Relatorio As New Classe_Vendas_Varias_Filiais_Relatorio
+        Dim Vendas = {New Movimento With {.Ordem = 1, .Ordem_Filial = 20}, New Movimento With {.Ordem = 2, .Ordem_Filial = 10}}
+        Dim Itens = {New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Codigo = "B", .Nome = "Bota", .Quantidade = 2D},
+                     New View_Movimento_Prod_Serv With {.Ordem_Movimento = 2, .Codigo = "B", .Nome = "Bota", .Quantidade = 1D},
+                     New View_Movimento_Prod_Serv With {.Ordem_Movimento = 2, .Codigo = "A", .Nome = "Anel", .Quantidade = 5D},
+                     New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Codigo = "A", .Nome = "Anel", .Quantidade = 7D, .Linha_Excluida = True},
+                     New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Codigo = "M", .Nome = "Montagem", .Quantidade = 1D, .Tipo = "V"}}
+
+        Dim Linhas = Relatorio.Montar_Linhas(Vendas, Itens, {10, 20})
+
+        Assert.Equal({"Anel", "Bota"}, Linhas.Select(Function(L) L.Nome))
+        Assert.Equal({5D, 0D, 5D}, {Linhas(0).Filial_1, Linhas(0).Filial_2, Linhas(0).Total})
+        Assert.Equal({1D, 2D, 3D}, {Linhas(1).Filial_1, Linhas(1).Filial_2, Linhas(1).Total})
+    End Sub
+
+    <Fact>
+    Public Sub Vendas_Varias_Filiais_Nao_Repete_Filial_Nem_Passa_De_Nove()
+        Dim Relatorio As New Classe_Vendas_Varias_Filiais_Relatorio
+        For i = 1 To 9
+            Assert.Equal("", Relatorio.Adiciona_Filial(CStr(i), "F" & i, i))
+        Next
+        Assert.NotEqual("", Relatorio.Adiciona_Filial("1", "F1", 1))
+        Assert.NotEqual("", Relatorio.Adiciona_Filial("10", "F10", 10))
+        Assert.Equal(9, Relatorio.Lista_Filiais.Count)
+    End Sub
+
 End Class
