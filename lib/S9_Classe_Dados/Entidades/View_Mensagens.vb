@@ -1,3 +1,4 @@
+Imports System.ComponentModel.DataAnnotations.Schema
 Imports System.Collections.ObjectModel
 Imports JaltaRio_Classe_Dados
 
@@ -18,6 +19,8 @@ Public Class View_Mensagens
     End Property
 
     Private _Foto_Funcionario As String
+    ''' <summary>The sender's photo, for the list.</summary>
+    <NotMapped>
     Public Property Foto_Funcionario As String
         Get
             Return _Foto_Funcionario
@@ -28,6 +31,8 @@ Public Class View_Mensagens
     End Property
 
     Private _NView_Mensagens_Funcionarios As ICollection(Of View_Mensagens_Funcionarios) = New ObservableCollection(Of View_Mensagens_Funcionarios)
+    ''' <summary>The copies of the message as the screens show and edit them (recipients being chosen included); read from View_Mensagens_Funcionarios.</summary>
+    <NotMapped>
     Public Property NView_Mensagens_Funcionarios As ICollection(Of View_Mensagens_Funcionarios)
         Get
             Return _NView_Mensagens_Funcionarios
@@ -48,6 +53,8 @@ Public Class View_Mensagens
     End Property
 
     Private _Pasta_Atual As String
+    ''' <summary>The folder of the copy of the employee reading the list.</summary>
+    <NotMapped>
     Public Property Pasta_Atual As String
         Get
             Return _Pasta_Atual
@@ -64,6 +71,46 @@ Public Class View_Mensagens
         End Get
         Set(value As ICollection(Of View_Mensagens_Funcionarios))
             SetProperty(_View_Mensagens_Funcionarios, value)
+        End Set
+    End Property
+
+    Private _Assunto As String
+    Public Property Assunto As String
+        Get
+            Return _Assunto
+        End Get
+        Set(value As String)
+            SetProperty(_Assunto, value)
+        End Set
+    End Property
+
+    Private _Texto_RTF As String
+    Public Property Texto_RTF As String
+        Get
+            Return _Texto_RTF
+        End Get
+        Set(value As String)
+            SetProperty(_Texto_RTF, value)
+        End Set
+    End Property
+
+    Private _Data_Envio As Date
+    Public Property Data_Envio As Date
+        Get
+            Return _Data_Envio
+        End Get
+        Set(value As Date)
+            SetProperty(_Data_Envio, value)
+        End Set
+    End Property
+
+    Private _Urgente As Boolean
+    Public Property Urgente As Boolean
+        Get
+            Return _Urgente
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Urgente, value)
         End Set
     End Property
 

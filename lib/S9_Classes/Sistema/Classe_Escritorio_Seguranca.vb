@@ -15,10 +15,6 @@ Public Class Classe_Escritorio_Seguranca(Of Tipo_Grupo As {Class, New, ITipoDeta
 
     Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
 
-    Public Sub New()
-        Inicializa_Contexto_Seguranca()
-    End Sub
-
     ''' <summary>The record whose permissions these are (0: not saved yet).</summary>
     Public Property Ordem_Pai As Integer
 
@@ -34,9 +30,27 @@ Public Class Classe_Escritorio_Seguranca(Of Tipo_Grupo As {Class, New, ITipoDeta
     Public Property Exibe_CheckBox_Opcional As Boolean
     Public Property Texto_ToolTip_Opcional As String
 
-    ''' <summary>The contexts the rows are read and written with.</summary>
-    Public Property Contexto_Seguranca_Funcionarios As S9DbContext
-    Public Property Contexto_Seguranca_Grupos As S9DbContext
+    Private _Contexto_Seguranca_Funcionarios As S9DbContext
+    Private _Contexto_Seguranca_Grupos As S9DbContext
+
+    ''' <summary>The contexts the rows are read and written with (opened when first used).</summary>
+    Public ReadOnly Property Contexto_Seguranca_Funcionarios As S9DbContext
+        Get
+            If _Contexto_Seguranca_Funcionarios Is Nothing Then _Contexto_Seguranca_Funcionarios = Novo_Contexto()
+            Return _Contexto_Seguranca_Funcionarios
+        End Get
+    End Property
+
+    Public ReadOnly Property Contexto_Seguranca_Grupos As S9DbContext
+        Get
+            If _Contexto_Seguranca_Grupos Is Nothing Then _Contexto_Seguranca_Grupos = Novo_Contexto()
+            Return _Contexto_Seguranca_Grupos
+        End Get
+    End Property
+
+    Private Shared Function Novo_Contexto() As S9DbContext
+        Return S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID, False)
+    End Function
 
     ''' <summary>Some employee other than the record's owner can be removed.</summary>
     Public ReadOnly Property Habilita_Remover_Funcionarios As Boolean
@@ -57,8 +71,8 @@ Public Class Classe_Escritorio_Seguranca(Of Tipo_Grupo As {Class, New, ITipoDeta
 
     ''' <summary>Opens new contexts (a record is being read again: what the old ones tracked is dropped).</summary>
     Public Sub Inicializa_Contexto_Seguranca()
-        Contexto_Seguranca_Funcionarios = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID, False)
-        Contexto_Seguranca_Grupos = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID, False)
+        _Contexto_Seguranca_Funcionarios = Novo_Contexto()
+        _Contexto_Seguranca_Grupos = Novo_Contexto()
     End Sub
 
     ''' <summary>Empties both lists (a new record).</summary>

@@ -1,0 +1,323 @@
+Imports System.Collections.ObjectModel
+Imports JaltaRio_Funcoes
+Imports S9_Ambiente
+Imports S9_Classe_Dados
+Imports S9_Excecao.Excecoes.Validacao
+Imports S9_Utilitarios_Dados
+
+''' <summary>
+''' The internal messages between employees (J248). A message (View_Mensagens) has one copy per employee
+''' (View_Mensagens_Funcionarios): the sender's in the sent folder, each recipient's in his inbox; each copy keeps its
+''' folder, read and marked states. The list (Lista) holds the messages of the user's copies in the folder Pasta_Atual.
+''' </summary>
+Public Class Classe_Mensagens
+    Inherits S9Classe_Dados(Of View_Mensagens)
+
+    ''' <summary>The folders every employee has; Ler_Nome gives the folder's name as stored in the copies.</summary>
+    Public Enum Pastas_Basicas_Mensagem
+        <Enumerador(1, "Meu E-mail")> Meu_E_mail = 1
+        <Enumerador(2, "A enviar")> A_enviar = 2
+        <Enumerador(3, "Enviadas")> Enviado = 3
+        <Enumerador(4, "Rascunhos")> Rascunho = 4
+        <Enumerador(4, "Rascunhos")> Rascunhos = 4
+        <Enumerador(5, "Lixeira")> Lixeira = 5
+    End Enum
+
+    ''' <summary>How a message being written starts; the extra value is the title of the writing screen.</summary>
+    Public Enum Tipo_Nova_Mensagem
+        <Enumerador(1, "Nova", "Nova Mensagem")> Nova = 1
+        <Enumerador(1, "Nova", "Nova Mensagem")> Nova_Mensagem = 1
+        <Enumerador(2, "Responder", "Responder")> RESPOSTA = 2
+        <Enumerador(2, "Responder", "Responder")> Reenvio = 2
+        <Enumerador(3, "Responder a todos", "Responder a Todos")> RESPONDER_TODOS = 3
+        <Enumerador(3, "Responder a todos", "Responder a Todos")> Reenvio_A_Todos = 3
+        <Enumerador(4, "Encaminhar", "Encaminhar")> ENCAMINHAR = 4
+    End Enum
+
+    Public Sub New()
+        MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+    End Sub
+
+    ''' <summary>The folder listed (a basic folder's name or one of the employee's folders).</summary>
+    Public Property Pasta_Atual As String = Ex_Enumeradores.Ler_Nome(Pastas_Basicas_Mensagem.Meu_E_mail)
+
+    ''' <summary>The most messages a search reads (0: all).</summary>
+    Public Property Limite_Pesquisa As Integer
+        Get
+            Return Qtde_Por_Pagina
+        End Get
+        Set(value As Integer)
+            Qtde_Por_Pagina = value
+        End Set
+    End Property
+
+    ''' <summary>The employee whose messages are listed or kept (message maintenance, settings).</summary>
+    Public ReadOnly Property Detalhe_Funcionario As New Detalhes_Sub_Tabela(Of Funcionarios)(S9DbContext.Conexao, "Codigo", "Apelido", "Ordem")
+    ''' <summary>The search filters by sender and by recipient.</summary>
+    Public ReadOnly Property Detalhe_Funcionario_Envio_Filtro As New Detalhes_Sub_Tabela(Of Funcionarios)(S9DbContext.Conexao, "Codigo", "Apelido", "Ordem")
+    Public ReadOnly Property Detalhe_Funcionario_Recebimento_Filtro As New Detalhes_Sub_Tabela(Of Funcionarios)(S9DbContext.Conexao, "Codigo", "Apelido", "Ordem")
+
+    Private _Ordem_Funcionario_Pesquisa As Integer
+    Private _Texto_Pesquisa As String = ""
+
+    Public Shared Function Nome_Pasta(Pasta As Pastas_Basicas_Mensagem) As String
+        Return Ex_Enumeradores.Ler_Nome(Pasta)
+    End Function
+
+#Region "Pesquisa"
+
+    ''' <summary>The messages of which the employee has a copy in the folder, with the text in the subject, newest first.</summary>
+    Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
+        Dim Funcionario = _Ordem_Funcionario_Pesquisa, Pasta = Pasta_Atual, Texto = _Texto_Pesquisa
+        Dim Consulta = Contexto_Pesquisa.Set(Of View_Mensagens)().Include("View_Mensagens_Funcionarios").
+            Where(Function(M) M.View_Mensagens_Funcionarios.Any(Function(C) C.Ordem_Funcionario = Funcionario AndAlso C.Pasta = Pasta))
+        If Texto <> "" Then Consulta = Consulta.Where(Function(M) M.Assunto.Contains(Texto))
+        Return Consulta.OrderByDescending(Function(M) M.Data_Envio).ThenByDescending(Function(M) M.Ordem)
+    End Function
+
+    ''' <summary>Lists the messages of the employee's copies in the folder (the first search of the screen: his inbox).</summary>
+    Public Sub Executa_Consultas_Iniciais()
+        _Ordem_Funcionario_Pesquisa = Ordem_Usuario_Atual()
+        Executa_Pesquisa(Monta_Query_Pro(Contexto_Lista), 1)
+        Preparar_Lista()
+    End Sub
+
+    Public Function Pesquisar_Mensagens_Pasta_Selecionada(Ordem_Funcionario As Integer, Pasta As String, Acrescentar As Boolean) As Task
+        Return Pesquisar_Mensagens_Pasta_Selecionada(Ordem_Funcionario, Pasta, "", Acrescentar)
+    End Function
+
+    ''' <summary>Lists the messages of the employee's copies in the folder whose subject has the text.</summary>
+    Public Function Pesquisar_Mensagens_Pasta_Selecionada(Ordem_Funcionario As Integer, Pasta As String, Texto As String, Acrescentar As Boolean) As Task
+        _Ordem_Funcionario_Pesquisa = Ordem_Funcionario
+        Pasta_Atual = Pasta
+        _Texto_Pesquisa = If(Texto, "").Trim()
+        Return Task.Run(Sub()
+                            Executa_Pesquisa(Monta_Query_Pro(Contexto_Lista), 1, Atualizar:=True, Acrescentar:=Acrescentar)
+                            Preparar_Lista()
+                        End Sub)
+    End Function
+
+    ''' <summary>How many of the user's copies in the folder are not read yet.</summary>
+    Public Function Buscar_Contagem_Nao_Lidas(Pasta As String) As Integer
+        Dim Funcionario = Ordem_Usuario_Atual()
+        Return Contexto_Linha.Set(Of View_Mensagens_Funcionarios)().Count(Function(C) C.Ordem_Funcionario = Funcionario AndAlso C.Pasta = Pasta AndAlso Not C.Lida)
+    End Function
+
+    ''' <summary>Each listed message shows its copies and the folder of the user's copy.</summary>
+    Private Sub Preparar_Lista()
+        If Lista Is Nothing Then Exit Sub
+        For Each Mensagem As View_Mensagens In Lista
+            Mensagem.NView_Mensagens_Funcionarios = New ObservableCollection(Of View_Mensagens_Funcionarios)(Mensagem.View_Mensagens_Funcionarios)
+            Mensagem.Pasta_Atual = Pasta_Atual
+        Next
+    End Sub
+
+#End Region
+
+#Region "Pastas, lidas e marcadas"
+
+    ''' <summary>The user's copy of the message in the folder listed (or any copy of his).</summary>
+    Public Function Copia_Usuario(Mensagem As View_Mensagens) As View_Mensagens_Funcionarios
+        Dim Funcionario = Ordem_Usuario_Atual()
+        Dim Copias = Mensagem.View_Mensagens_Funcionarios.Where(Function(C) C.Ordem_Funcionario = Funcionario).ToList()
+        Return If(Copias.FirstOrDefault(Function(C) C.Pasta = Pasta_Atual), Copias.FirstOrDefault())
+    End Function
+
+    ''' <summary>Moves the user's copies of the messages to the folder.</summary>
+    Public Function Altera_Pasta_Mensagens(Mensagens As IEnumerable(Of View_Mensagens), Pasta As String) As Task
+        Dim Itens = Mensagens.ToList()
+        Return Task.Run(Sub() Alterar_Copias(Itens, Sub(C) C.Pasta = Pasta))
+    End Function
+
+    Public Sub Altera_Pasta_Mensagem(Mensagem As View_Mensagens, Pasta As String)
+        Alterar_Copias({Mensagem}, Sub(C) C.Pasta = Pasta)
+    End Sub
+
+    ''' <summary>Sends the messages to the trash; those already in the trash are deleted for the user.</summary>
+    Public Function Exclui_Mensagens(Mensagens As IEnumerable(Of View_Mensagens)) As Task
+        Dim Itens = Mensagens.ToList()
+        Return Task.Run(Sub()
+                            If Pasta_Atual = Nome_Pasta(Pastas_Basicas_Mensagem.Lixeira) Then
+                                Apagar_Copias(Itens)
+                            Else
+                                Alterar_Copias(Itens, Sub(C) C.Pasta = Nome_Pasta(Pastas_Basicas_Mensagem.Lixeira))
+                            End If
+                        End Sub)
+    End Function
+
+    ''' <summary>Deletes the user's copy of the message (a message no copy is left of is deleted).</summary>
+    Public Sub Exclui_Mensagem(Mensagem As View_Mensagens)
+        Apagar_Copias({Mensagem})
+    End Sub
+
+    ''' <summary>Deletes the user's copies in the trash.</summary>
+    Public Function Limpa_Lixeira() As Task
+        Dim Funcionario = Ordem_Usuario_Atual()
+        Dim Lixeira = Nome_Pasta(Pastas_Basicas_Mensagem.Lixeira)
+        Return Task.Run(Sub()
+                            Using Contexto = Novo_Contexto()
+                                Dim Copias = Contexto.Set(Of View_Mensagens_Funcionarios)().Where(Function(C) C.Ordem_Funcionario = Funcionario AndAlso C.Pasta = Lixeira).ToList()
+                                Contexto.Set(Of View_Mensagens_Funcionarios)().RemoveRange(Copias)
+                                Contexto.SaveChanges()
+                                Apagar_Sem_Copias(Contexto)
+                            End Using
+                        End Sub)
+    End Function
+
+    Public Function Alternar_Mensagens_Marcadas(Mensagens As IEnumerable(Of View_Mensagens), Marcar As Boolean) As Task
+        Dim Itens = Mensagens.ToList()
+        Return Task.Run(Sub() Alterar_Copias(Itens, Sub(C) C.Marcada = Marcar))
+    End Function
+
+    Public Function Alternar_Mensagens_Lidas(Mensagens As IEnumerable(Of View_Mensagens), Lidas As Boolean) As Task
+        Dim Itens = Mensagens.ToList()
+        Return Task.Run(Sub() Alterar_Copias(Itens, Sub(C) C.Lida = Lidas))
+    End Function
+
+    Public Function Alternar_Mensagem_Marcada(Mensagem As View_Mensagens, Marcar As Boolean) As Task
+        Return Task.Run(Sub() Alterar_Copias({Mensagem}, Sub(C) C.Marcada = Marcar))
+    End Function
+
+    ''' <summary>A message opened is read.</summary>
+    Public Sub Alternar_Mensagem_Lida(Mensagem As View_Mensagens)
+        Alterar_Copias({Mensagem}, Sub(C) C.Lida = True)
+    End Sub
+
+    ''' <summary>The warning before moving or deleting selected messages of which some are marked (those stay).</summary>
+    Public Function Verifica_Qtde_Marcadas(Mensagens As IEnumerable(Of View_Mensagens)) As String
+        Dim Marcadas = Mensagens.Count(Function(M) Copia_Usuario(M) IsNot Nothing AndAlso Copia_Usuario(M).Marcada)
+        If Marcadas = 0 Then Return ""
+        Return If(Marcadas = 1, "Uma das mensagens selecionadas está marcada e não será alterada.",
+                  Marcadas & " das mensagens selecionadas estão marcadas e não serão alteradas.") & " Deseja continuar?"
+    End Function
+
+    ''' <summary>Changes the user's copies of the messages and writes them.</summary>
+    Private Sub Alterar_Copias(Mensagens As IEnumerable(Of View_Mensagens), Alteracao As Action(Of View_Mensagens_Funcionarios))
+        Dim Ordens = Mensagens.Select(Function(M) Copia_Usuario(M)).Where(Function(C) C IsNot Nothing).Select(Function(C) C.Ordem).ToList()
+        Using Contexto = Novo_Contexto()
+            For Each Copia In Contexto.Set(Of View_Mensagens_Funcionarios)().Where(Function(C) Ordens.Contains(C.Ordem)).ToList()
+                Alteracao(Copia)
+            Next
+            Contexto.SaveChanges()
+        End Using
+        For Each Mensagem In Mensagens
+            Dim Copia = Copia_Usuario(Mensagem)
+            If Copia IsNot Nothing Then Alteracao(Copia)
+        Next
+    End Sub
+
+    Private Sub Apagar_Copias(Mensagens As IEnumerable(Of View_Mensagens))
+        Dim Ordens = Mensagens.Select(Function(M) Copia_Usuario(M)).Where(Function(C) C IsNot Nothing).Select(Function(C) C.Ordem).ToList()
+        Using Contexto = Novo_Contexto()
+            Contexto.Set(Of View_Mensagens_Funcionarios)().RemoveRange(Contexto.Set(Of View_Mensagens_Funcionarios)().Where(Function(C) Ordens.Contains(C.Ordem)).ToList())
+            Contexto.SaveChanges()
+            Apagar_Sem_Copias(Contexto)
+        End Using
+    End Sub
+
+    ''' <summary>A message no employee keeps a copy of is deleted.</summary>
+    Private Shared Sub Apagar_Sem_Copias(Contexto As S9DbContext)
+        Dim Orfas = Contexto.Set(Of View_Mensagens)().Where(Function(M) Not M.View_Mensagens_Funcionarios.Any()).ToList()
+        If Orfas.Count = 0 Then Exit Sub
+        Contexto.Set(Of View_Mensagens)().RemoveRange(Orfas)
+        Contexto.SaveChanges()
+    End Sub
+
+    Private Function Novo_Contexto() As S9DbContext
+        Return S9DbContext.Conectar(Conexao, Caminho_ArqID, False)
+    End Function
+
+#End Region
+
+#Region "Escrever e enviar"
+
+    ''' <summary>A new message of the user.</summary>
+    Public Function Prepara_Nova_Mensagem() As View_Mensagens
+        Dim Mensagem As New View_Mensagens With {.Ordem_Funcionario = Ordem_Usuario_Atual(), .Assunto = "", .Texto_RTF = ""}
+        Mensagem.NView_Mensagens_Funcionarios = New ObservableCollection(Of View_Mensagens_Funcionarios)
+        Return Mensagem
+    End Function
+
+    ''' <summary>
+    ''' A reply (to the sender), a reply to all (the sender and the other recipients but the user) or a forward (no
+    ''' recipient) of the message, with its subject prefixed and its text kept.
+    ''' </summary>
+    Public Function Prepara_Resposta_Encaminhada(Tipo As Tipo_Nova_Mensagem, Original As View_Mensagens) As View_Mensagens
+        Dim Mensagem = Prepara_Nova_Mensagem()
+        Dim Prefixo = If(Tipo = Tipo_Nova_Mensagem.ENCAMINHAR, "ENC: ", "RE: ")
+        Dim Assunto = If(Original.Assunto, "")
+        Mensagem.Assunto = If(Assunto.StartsWith(Prefixo), Assunto, Prefixo & Assunto)
+        Mensagem.Texto_RTF = Original.Texto_RTF
+        Dim Usuario = Ordem_Usuario_Atual()
+        Dim Destinatarios As New List(Of Integer)
+        Select Case Tipo
+            Case Tipo_Nova_Mensagem.RESPOSTA
+                Destinatarios.Add(Original.Ordem_Funcionario)
+            Case Tipo_Nova_Mensagem.RESPONDER_TODOS
+                Destinatarios.Add(Original.Ordem_Funcionario)
+                Destinatarios.AddRange(Original.View_Mensagens_Funcionarios.Select(Function(C) C.Ordem_Funcionario))
+        End Select
+        For Each Ordem In Destinatarios.Distinct().Where(Function(O) O <> 0 AndAlso O <> Usuario)
+            Dim Copia = Original.View_Mensagens_Funcionarios.FirstOrDefault(Function(C) C.Ordem_Funcionario = Ordem)
+            Mensagem.NView_Mensagens_Funcionarios.Add(New View_Mensagens_Funcionarios With {.Ordem_Funcionario = Ordem, .Apelido = If(Copia Is Nothing, "", Copia.Apelido)})
+        Next
+        Return Mensagem
+    End Function
+
+    ''' <summary>
+    ''' Sends the message: the sender keeps a read copy in the sent folder and each recipient gets an unread copy in his
+    ''' inbox. A draft being sent leaves the drafts. Recipients and subject are required.
+    ''' </summary>
+    Public Sub Enviar_Mensagem(Mensagem As View_Mensagens)
+        Dim Destinatarios = Destinatarios_Da(Mensagem)
+        If Destinatarios.Count = 0 Then Throw New Campo_Obrigatorio_Branco("Para", "Informe ao menos um destinatário.")
+        If String.IsNullOrWhiteSpace(Mensagem.Assunto) Then Throw New Campo_Obrigatorio_Branco("Assunto")
+        Dim Copias = Destinatarios.Select(Function(D) New View_Mensagens_Funcionarios With {
+                         .Ordem_Funcionario = D.Ordem_Funcionario, .Apelido = D.Apelido, .Pasta = Nome_Pasta(Pastas_Basicas_Mensagem.Meu_E_mail)}).ToList()
+        Copias.Add(New View_Mensagens_Funcionarios With {.Ordem_Funcionario = Ordem_Usuario_Atual(), .Pasta = Nome_Pasta(Pastas_Basicas_Mensagem.Enviado), .Lida = True})
+        Gravar_Mensagem(Mensagem, Copias)
+    End Sub
+
+    ''' <summary>Keeps the message being written in the user's drafts (recipients are kept with it, without copies).</summary>
+    Public Sub Gravar_Rascunho(Mensagem As View_Mensagens)
+        Dim Copias As New List(Of View_Mensagens_Funcionarios) From {
+            New View_Mensagens_Funcionarios With {.Ordem_Funcionario = Ordem_Usuario_Atual(), .Pasta = Nome_Pasta(Pastas_Basicas_Mensagem.Rascunho), .Lida = True}}
+        Gravar_Mensagem(Mensagem, Copias)
+    End Sub
+
+    Private Shared Function Destinatarios_Da(Mensagem As View_Mensagens) As List(Of View_Mensagens_Funcionarios)
+        Dim Lista = If(Mensagem.NView_Mensagens_Funcionarios, Mensagem.View_Mensagens_Funcionarios)
+        Dim Do_Remetente = {Nome_Pasta(Pastas_Basicas_Mensagem.Enviado), Nome_Pasta(Pastas_Basicas_Mensagem.Rascunho)}
+        Return Lista.Where(Function(C) C.Ordem_Funcionario <> 0 AndAlso Not Do_Remetente.Contains(C.Pasta)).
+            GroupBy(Function(C) C.Ordem_Funcionario).Select(Function(G) G.First()).ToList()
+    End Function
+
+    ''' <summary>Writes the message (a draft is replaced) with the copies.</summary>
+    Private Sub Gravar_Mensagem(Mensagem As View_Mensagens, Copias As List(Of View_Mensagens_Funcionarios))
+        Using Contexto = Novo_Contexto()
+            Dim Linha_Gravar As View_Mensagens = Nothing
+            If Mensagem.Ordem <> 0 Then
+                Linha_Gravar = Contexto.Set(Of View_Mensagens)().Include("View_Mensagens_Funcionarios").FirstOrDefault(Function(M) M.Ordem = Mensagem.Ordem)
+            End If
+            If Linha_Gravar Is Nothing Then
+                Linha_Gravar = New View_Mensagens
+                Contexto.Set(Of View_Mensagens)().Add(Linha_Gravar)
+            Else
+                Contexto.Set(Of View_Mensagens_Funcionarios)().RemoveRange(Linha_Gravar.View_Mensagens_Funcionarios.ToList())
+            End If
+            Linha_Gravar.Ordem_Funcionario = Ordem_Usuario_Atual()
+            Linha_Gravar.Assunto = Mensagem.Assunto
+            Linha_Gravar.Texto_RTF = Mensagem.Texto_RTF
+            Linha_Gravar.Urgente = Mensagem.Urgente
+            Linha_Gravar.Data_Envio = Contexto.MSSQL_GetDate()
+            For Each Copia In Copias
+                Linha_Gravar.View_Mensagens_Funcionarios.Add(Copia)
+            Next
+            Contexto.SaveChanges()
+            Mensagem.Ordem = Linha_Gravar.Ordem
+        End Using
+    End Sub
+
+#End Region
+
+End Class

@@ -1,0 +1,45 @@
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports Xunit
+
+Public Class Mensagens_Testes
+
+    Private Shared Function Original() As View_Mensagens
+        Dim Mensagem As New View_Mensagens With {.Ordem = 10, .Ordem_Funcionario = 2, .Assunto = "Estoque", .Texto_RTF = "texto"}
+        Mensagem.View_Mensagens_Funcionarios.Add(New View_Mensagens_Funcionarios With {.Ordem_Funcionario = 2, .Apelido = "ANA", .Pasta = "Enviadas"})
+        Mensagem.View_Mensagens_Funcionarios.Add(New View_Mensagens_Funcionarios With {.Ordem_Funcionario = 9, .Apelido = "RUI", .Pasta = "Meu E-mail"})
+        Return Mensagem
+    End Function
+
+    <Fact>
+    Public Sub Resposta_Vai_Ao_Remetente_Resposta_A_Todos_Aos_Outros_E_Encaminhar_A_Ninguem()
+        Dim Controlador As New Classe_Mensagens
+
+        Dim Resposta = Controlador.Prepara_Resposta_Encaminhada(Classe_Mensagens.Tipo_Nova_Mensagem.RESPOSTA, Original())
+        Assert.Equal("RE: Estoque", Resposta.Assunto)
+        Assert.Equal({2}, Resposta.NView_Mensagens_Funcionarios.Select(Function(C) C.Ordem_Funcionario))
+
+        Dim Todos = Controlador.Prepara_Resposta_Encaminhada(Classe_Mensagens.Tipo_Nova_Mensagem.RESPONDER_TODOS, Original())
+        Assert.Equal({2, 9}, Todos.NView_Mensagens_Funcionarios.Select(Function(C) C.Ordem_Funcionario))
+
+        Dim Encaminhada = Controlador.Prepara_Resposta_Encaminhada(Classe_Mensagens.Tipo_Nova_Mensagem.ENCAMINHAR, Original())
+        Assert.Equal("ENC: Estoque", Encaminhada.Assunto)
+        Assert.Equal("texto", Encaminhada.Texto_RTF)
+        Assert.Empty(Encaminhada.NView_Mensagens_Funcionarios)
+    End Sub
+
+    <Fact>
+    Public Sub Enviar_Sem_Destinatario_Ou_Sem_Assunto_Recusa()
+        Dim Controlador As New Classe_Mensagens
+        Dim Sem_Destinatario = Controlador.Prepara_Nova_Mensagem()
+        Sem_Destinatario.Assunto = "Oi"
+        Dim Erro = Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco)(Sub() Controlador.Enviar_Mensagem(Sem_Destinatario))
+        Assert.Equal("Para", Erro.Nome_Campo)
+
+        Dim Sem_Assunto = Controlador.Prepara_Nova_Mensagem()
+        Sem_Assunto.NView_Mensagens_Funcionarios.Add(New View_Mensagens_Funcionarios With {.Ordem_Funcionario = 9})
+        Erro = Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco)(Sub() Controlador.Enviar_Mensagem(Sem_Assunto))
+        Assert.Equal("Assunto", Erro.Nome_Campo)
+    End Sub
+
+End Class
