@@ -240,13 +240,13 @@ Partial Public Class Tela_ProdServ
                 ' The tax tab is opened early for a new item when Corporate is enabled and NCM or
                 ' a tax class is required for products.
                 If ((Controlador_Produtos.Configuracao.OBRIGA_NCM Or Controlador_Produtos.Configuracao.OBRIGA_CLASSE_IMPOSTO_ENTRADA Or Controlador_Produtos.Configuracao.OBRIGA_CLASSE_IMPOSTO_SAIDA) And Ambiente.Seguranca.Habilita_Corporate) Then
-                    Slider_Menu.Retorna_Item(Of TaxTab)(Nothing).IsEnabled = True
+                    Slider_Menu.Retorna_Item(Of ProdServImpostosPanel)(Nothing).IsEnabled = True
                     Controlador_Produtos.Inicializa_Controlador_Aba_Impostos()
                 End If
             Else
                 ' For services the NBS code takes the place of NCM.
                 If ((Controlador_Produtos.Configuracao.OBRIGA_NBS Or Controlador_Produtos.Configuracao.OBRIGA_CLASSE_IMPOSTO_ENTRADA Or Controlador_Produtos.Configuracao.OBRIGA_CLASSE_IMPOSTO_SAIDA Or Controlador_Produtos.Configuracao.OBRIGA_NBS) And Ambiente.Seguranca.Habilita_Corporate) Then
-                    Slider_Menu.Retorna_Item(Of TaxTab)(Nothing).IsEnabled = True
+                    Slider_Menu.Retorna_Item(Of ProdServImpostosPanel)(Nothing).IsEnabled = True
                     Controlador_Produtos.Inicializa_Controlador_Aba_Impostos()
                 End If
             End If
@@ -258,10 +258,10 @@ Partial Public Class Tela_ProdServ
             ' These tabs hold product-only data, so they stay disabled for services.
             Slider_Menu.Retorna_Item(Of SerialLotTab)(Nothing).IsEnabled = Not _Servico
             Slider_Menu.Retorna_Item(Of ComponentsTab)(Nothing).IsEnabled = Not _Servico
-            Slider_Menu.Retorna_Item(Of StockTab)(Nothing).IsEnabled = Not _Servico
+            Slider_Menu.Retorna_Item(Of MinIdealStockControl)(Nothing).IsEnabled = Not _Servico
             Slider_Menu.Retorna_Item(Of ProdServAuditScreen)(Nothing).IsEnabled = Not _Servico
             Slider_Menu.Retorna_Item(Of ProductAttributesTab)(Nothing).IsEnabled = Not _Servico
-            Slider_Menu.Retorna_Item(Of ProductImagesTab)(Nothing).IsEnabled = Not _Servico
+            Slider_Menu.Retorna_Item(Of ProductPhotosControl)(Nothing).IsEnabled = Not _Servico
 
             'Volta primeira aba caso esteja desabilitada.
             If Not Slider_Menu.SelectedItem Is Nothing AndAlso Not CType(Slider_Menu.SelectedItem, JaltaRioControls.JaltaRioSliderItem).IsEnabled Then Slider_Menu.Seleciona_Primeiro_Disponivel()

@@ -25,6 +25,13 @@ Public Class UC_Cadastro_Basico_Inativo
     Private ReadOnly _Novas As New List(Of Object)
     Private _Selecionar_Ao_Gravar As Boolean
 
+    ''' <summary>The flags of the rows shown as check columns (field, header), where the rows have them.</summary>
+    Protected Overridable ReadOnly Property Marcacoes As Dictionary(Of String, String)
+        Get
+            Return New Dictionary(Of String, String) From {{"Inativo", "Inativo"}}
+        End Get
+    End Property
+
     ''' <summary>True: Novo fills the next free code.</summary>
     Protected Overridable ReadOnly Property Usa_Proximo_Codigo As Boolean
         Get
@@ -98,9 +105,12 @@ Public Class UC_Cadastro_Basico_Inativo
         Dim Estilo_Nome As New Style(GetType(TextBox))
         If Tamanho_Nome > 0 Then Estilo_Nome.Setters.Add(New Setter(TextBox.MaxLengthProperty, Tamanho_Nome))
         Lista.Columns.Add(New DataGridTextColumn With {.Header = "Nome", .Binding = New Data.Binding(Fonte.Campo_Detalhe), .EditingElementStyle = Estilo_Nome, .Width = New DataGridLength(1, DataGridLengthUnitType.Star)})
-        If _Linhas.Count > 0 AndAlso _Linhas(0).GetType().GetProperty("Inativo") IsNot Nothing OrElse _Linhas.Count = 0 AndAlso Fonte.Nova_Linha_Cadastro(False).GetType().GetProperty("Inativo") IsNot Nothing Then
-            Lista.Columns.Add(New DataGridCheckBoxColumn With {.Header = "Inativo", .Binding = New Data.Binding("Inativo")})
-        End If
+        Dim Tipo_Linha = If(_Linhas.Count > 0, _Linhas(0), Fonte.Nova_Linha_Cadastro(False)).GetType()
+        For Each Marcacao In Marcacoes
+            If Tipo_Linha.GetProperty(Marcacao.Key) IsNot Nothing Then
+                Lista.Columns.Add(New DataGridCheckBoxColumn With {.Header = Marcacao.Value, .Binding = New Data.Binding(Marcacao.Key)})
+            End If
+        Next
         Lista.ItemsSource = _Linhas
     End Sub
 
