@@ -1,0 +1,36 @@
+Imports S9_Ambiente.Enumerador.Financeiro
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports Xunit
+
+Public Class Recibos_Testes
+
+    <Fact>
+    Public Sub Recibo_Soma_O_Pago_E_Mostra_Uma_Linha_Por_Conta_Oito_Por_Pagina()
+        Dim Contas As New List(Of IFinanceiro_Contas)
+        For I = 1 To 10
+            ' The first account was charged 12 (interest); the others their value of 10.
+            Contas.Add(New Financeiro_Contas With {.Ordem = I, .Descricao = "Parcela " & I, .Valor_Total = 10D, .Valor_Total_Cobrado = If(I = 1, 12D, 0D),
+                                                   .Data_Vencimento = New Date(2026, I, 5)})
+        Next
+        Dim Recibo As New Classe_Financeiro_Recibos(Tela_De_Origem.Contas_A_Receber, False)
+        Recibo.Gerar(Contas)
+
+        Assert.Equal(102D, Recibo.Linha.Valor)
+        Assert.Equal(2, Recibo.Total_Paginas)
+        Assert.StartsWith("Parcela 1 - Venc. 05/01/2026", Recibo.Linha.Linha_Obs_1)
+        Assert.StartsWith("Parcela 8", Recibo.Linha.Linha_Obs_8)
+
+        Recibo.Avanca_Pagina(False)
+        Assert.Equal(2, Recibo.Pagina_Atual)
+        Assert.StartsWith("Parcela 9", Recibo.Linha.Linha_Obs_1)
+        Assert.Equal("", Recibo.Linha.Linha_Obs_3)
+
+        ' A line typed on the page is kept when paging back.
+        Recibo.Linha.Linha_Obs_3 = "Obs"
+        Recibo.Volta_Pagina(True)
+        Assert.Equal(11, Recibo.Linhas_Recibo.Count)
+        Assert.Equal("Obs", Recibo.Linhas_Recibo(10))
+    End Sub
+
+End Class
