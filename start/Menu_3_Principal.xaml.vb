@@ -47,6 +47,7 @@ Public Class Menu_3_Principal
         Menu_Principal.Cadastros.Items.Add(SubMenu_Cad_Relatorios_CliFor_Cred_Cli)
         Entrada(Menu_Principal.Cadastros, "Cidades", "Cidades", Function() New Tela_Cidades)
         Entrada(Menu_Principal.Cadastros, "Cotações", "Cotacoes", Function() New Tela_Cotacoes)
+        Entrada(Menu_Principal.Cadastros, "Apagar Tabela de Preço", "Apagar_Tabela_Preco", Function() New Tela_Apagar_Tabela_Preco)
 
         Dim Item_Informacoes As New JaltaRioMenu_Principal_Item With {.Header = "Informações"}
         AddHandler Item_Informacoes.Click, Sub() Menu_Principal.Exibindo_Informacoes = True
