@@ -1,48 +1,49 @@
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
-''' Row of the table A_Fazer.
+''' Row of the table A_Fazer: a to-do item (title, area, priority, deadline, whether done) of the employee who wrote
+''' it, seen by him and by the employees of its permissions (View_A_Fazer_Funcionarios).
 ''' </summary>
 Public Class A_Fazer
-    Inherits BindableBase
+    Inherits A_Fazer_Pesquisa_Detalhe
 
-    Private _Ordem As Integer
-    Public Property Ordem As Integer
+    Private _Descricao As String
+    Public Property Descricao As String
         Get
-            Return _Ordem
-        End Get
-        Set(value As Integer)
-            SetProperty(_Ordem, value)
-        End Set
-    End Property
-
-    Private _Prioridade As Integer
-    Public Property Prioridade As Integer
-        Get
-            Return _Prioridade
-        End Get
-        Set(value As Integer)
-            SetProperty(_Prioridade, value)
-        End Set
-    End Property
-
-    Private _Terminar_Ate As String
-    Public Property Terminar_Ate As String
-        Get
-            Return _Terminar_Ate
+            Return _Descricao
         End Get
         Set(value As String)
-            SetProperty(_Terminar_Ate, value)
+            SetProperty(_Descricao, value)
         End Set
     End Property
 
-    Private _Titulo As String
-    Public Property Titulo As String
+    Private _Importante As Boolean
+    Public Property Importante As Boolean
         Get
-            Return _Titulo
+            Return _Importante
         End Get
-        Set(value As String)
-            SetProperty(_Titulo, value)
+        Set(value As Boolean)
+            SetProperty(_Importante, value)
+        End Set
+    End Property
+
+    Private _Data_Cadastro As Date
+    Public Property Data_Cadastro As Date
+        Get
+            Return _Data_Cadastro
+        End Get
+        Set(value As Date)
+            SetProperty(_Data_Cadastro, value)
+        End Set
+    End Property
+
+    Private _Data_Conclusao As Date?
+    Public Property Data_Conclusao As Date?
+        Get
+            Return _Data_Conclusao
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data_Conclusao, value)
         End Set
     End Property
 
