@@ -615,7 +615,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
         ' Only layouts whose type code matches this enum value appear in the booklet search.
         Dim tipo_Layout As String = Ex_Enumeradores.Ler_Codigo(Enumerador.Layout_Configuravel.Enum_Tipos_Layout.Carne_PIMACO)
 
-        Dim Busca = New Tela_Busca_Basicos(Of Layout_Impressao, Layout_Impressao)(Tela_Raiz, Tela_Em_Si, "Layouts de Carnês - Busca",
+        Dim Busca = New S9_Utilitarios_Dados.Tela_Busca_Basicos(Of Layout_Impressao, Layout_Impressao)(Tela_Raiz, Tela_Em_Si, "Layouts de Carnês - Busca",
                                                                                   Me._UC_Observacoes_Carne.Text_Observacao_1, Nothing, "", Nothing,
                                                                                   Function(F) F.Tipo_Layout = tipo_Layout,
                                                                                   {"Nome", "Ordem", "Formato_Layout"}, "", {"Nome"}, Nothing,
@@ -1187,7 +1187,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
             If Containers(0) IsNot Tela_Raiz Then Foco = Tela_Atalho.B_Ticket : Tamanho_Tela = New Thickness(150, 50, 150, 50)
 
             Dim tipo_Layout As String = Ex_Enumeradores.Ler_Codigo(Enumerador.Layout_Configuravel.Enum_Tipos_Layout.Recibo_PIMACO)
-            Dim Busca = New Tela_Busca_Basicos(Of Layout_Impressao, Layout_Impressao)(Containers(0), Containers(1), "Layouts de Tickets - Busca",
+            Dim Busca = New S9_Utilitarios_Dados.Tela_Busca_Basicos(Of Layout_Impressao, Layout_Impressao)(Containers(0), Containers(1), "Layouts de Tickets - Busca",
                                                                                      Foco, Nothing, "", Nothing,
                                                                                      Function(F) F.Tipo_Layout = tipo_Layout,
                                                                                      {"Nome", "Ordem", "Formato_Layout"}, "", {"Nome"}, Nothing,

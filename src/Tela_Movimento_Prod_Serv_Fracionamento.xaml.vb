@@ -21,7 +21,7 @@ Public Class Tela_Movimento_Prod_Serv_Fracionamento : Inherits JaltaRioControls.
 #Region "Atributos"
 
     WithEvents _Controlador As Classe_Movimento_Prod_Serv_Fracionamento
-    WithEvents _DC As New DirtyChecker
+    WithEvents _DC As New S9_DirtyChecker.DirtyChecker
     Dim _Espera As Espera_Circular
     ''' <summary>
     ''' A field initializer, so the permission is read once when the screen is built, not on each
