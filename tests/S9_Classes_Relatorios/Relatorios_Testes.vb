@@ -92,4 +92,23 @@ Public Class Relatorios_Testes
         Assert.Equal(9, Relatorio.Lista_Filiais.Count)
     End Sub
 
+    <Fact>
+    Public Sub Campos_Com_DataField_Saem_Do_Cabecalho_E_Sao_Impressos_Em_Cada_Linha()
+        Dim Carta As New Relatorio_Carta_Correcao
+        Carta.empresa1.Text = "Loja"
+
+        Assert.Contains(Carta.empresa1, Carta.Campos_Cabecalho())
+        Assert.DoesNotContain(Carta.Correcao, Carta.Campos_Cabecalho())
+        Assert.Contains(Carta.Correcao, Carta.Campos_Detalhe())
+        Assert.DoesNotContain(Carta.Hora, Carta.Campos_Detalhe())
+    End Sub
+
+    <Fact>
+    Public Sub Comprovante_TEF_Tem_Uma_Linha_Por_Linha_Do_Texto()
+        Dim Comprovante As New Relatorio_TEF("VIA CLIENTE" & vbCrLf & "VALOR 10,00" & vbLf & "APROVADA")
+
+        Assert.Equal({"VIA CLIENTE", "VALOR 10,00", "APROVADA"},
+                     Comprovante.DataSource.Cast(Of Relatorio_TEF.Linha_Comprovante).Select(Function(L) L.Texto))
+    End Sub
+
 End Class

@@ -20,6 +20,8 @@ Public Class Modelo_Relatorio
     End Sub
 
     Public Property Titulo As New Campo_Relatorio
+    ''' <summary>The rows of a layout that brings its own (Relatorio.Abrir1 prints them).</summary>
+    Public Property DataSource As IEnumerable
     Public Property Imagem As New Imagem_Relatorio
 
     ''' <summary>Header lines added by the controller (the filters of the report), after the layout's own fields.</summary>
@@ -50,13 +52,22 @@ Public Class Modelo_Relatorio
         Cabecalho.Add(New Campo_Relatorio(Rotulo, Formato) With {.Value = Valor})
     End Sub
 
-    ''' <summary>The header fields: those the layout declares (besides Titulo), then Cabecalho.</summary>
+    ''' <summary>The header fields: those the layout declares (besides Titulo) without DataField, then Cabecalho.</summary>
     Public Function Campos_Cabecalho() As List(Of Campo_Relatorio)
-        Dim Campos = (From Propriedade In Me.GetType().GetProperties(BindingFlags.Public Or BindingFlags.Instance)
-                      Where Propriedade.PropertyType Is GetType(Campo_Relatorio) AndAlso Propriedade.Name <> NameOf(Titulo)
-                      Select DirectCast(Propriedade.GetValue(Me), Campo_Relatorio)).Where(Function(C) C IsNot Nothing).ToList()
+        Dim Campos = Campos_Declarados().Where(Function(C) String.IsNullOrEmpty(C.DataField)).ToList()
         Campos.AddRange(Cabecalho)
         Return Campos
+    End Function
+
+    ''' <summary>The fields printed for each row: those the layout declares with DataField.</summary>
+    Public Function Campos_Detalhe() As List(Of Campo_Relatorio)
+        Return Campos_Declarados().Where(Function(C) Not String.IsNullOrEmpty(C.DataField)).ToList()
+    End Function
+
+    Private Function Campos_Declarados() As List(Of Campo_Relatorio)
+        Return (From Propriedade In Me.GetType().GetProperties(BindingFlags.Public Or BindingFlags.Instance)
+                Where Propriedade.PropertyType Is GetType(Campo_Relatorio) AndAlso Propriedade.Name <> NameOf(Titulo)
+                Select DirectCast(Propriedade.GetValue(Me), Campo_Relatorio)).Where(Function(C) C IsNot Nothing).ToList()
     End Function
 
     ''' <summary>The value of a field of a row ("A.B" reads B of the row's A); Nothing when a part is missing.</summary>

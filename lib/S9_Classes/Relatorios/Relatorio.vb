@@ -62,6 +62,29 @@ Public Module Relatorio
     End Sub
 
     ''' <summary>
+    ''' Opens a layout that brings its rows (DataSource), or the rows of Lista when given, as Abrir
+    ''' does; Paisagem lays the pages lying.
+    ''' </summary>
+    Public Sub Abrir1(Modelo As Modelo_Relatorio,
+                      Optional Imprimir_Direto As Boolean = False,
+                      Optional Aguardar As Boolean = False,
+                      Optional Impressao As Object = Nothing,
+                      Optional Impressora As String = Nothing,
+                      Optional Lista As IEnumerable = Nothing,
+                      Optional Titulo_Janela As String = "",
+                      Optional Paisagem As Boolean = False)
+        If Paisagem Then Modelo.Paisagem = True
+        Abrir(If(Lista, Modelo.DataSource), Modelo, Imprimir_Direto, Impressao, Impressora, Titulo_Janela, Aguardar)
+    End Sub
+
+    ''' <summary>Asks which printer to use; Nome is "" when the user cancels.</summary>
+    Public Function Mostrar_Tela_Selecionar_Impressora() As Impressora_Selecionada
+        Dim Dialogo As New PrintDialog
+        If Dialogo.ShowDialog() <> True OrElse Dialogo.PrintQueue Is Nothing Then Return New Impressora_Selecionada With {.Nome = ""}
+        Return New Impressora_Selecionada With {.Nome = Dialogo.PrintQueue.FullName}
+    End Function
+
+    ''' <summary>
     ''' Prints the rows of Lista with the layout Modelo on Impressora (the default printer when not
     ''' given); Escolher shows the printer dialog first. False when the dialog was cancelled.
     ''' </summary>
@@ -105,6 +128,20 @@ Public Module Relatorio
         Next
 
         Dim Linhas = Lista.Cast(Of Object).ToList()
+        Dim Detalhe = Modelo.Campos_Detalhe()
+        If Modelo.Colunas.Count = 0 AndAlso Detalhe.Count > 0 Then
+            ' A form per row: its fields one under the other.
+            For i = 0 To Linhas.Count - 1
+                Dim Formulario As New Section With {.BreakPageBefore = Modelo.Quebrar_Pagina AndAlso i > 0, .Margin = New Thickness(0, If(Detalhe.Count > 1, 12, 0), 0, 0)}
+                For Each Campo In Detalhe
+                    Dim Texto = Modelo_Relatorio.Formatar(Modelo_Relatorio.Valor(Linhas(i), Campo.DataField), Campo.Formato)
+                    Formulario.Blocks.Add(New Paragraph(New Run(If(String.IsNullOrEmpty(Campo.Rotulo), Texto, Campo.Rotulo & ": " & Texto))) With {.Margin = New Thickness(0)})
+                Next
+                Documento.Blocks.Add(Formulario)
+            Next
+            Return Documento
+        End If
+
         Dim Agrupado = Not String.IsNullOrEmpty(Modelo.Campo_Grupo)
         Dim Primeiro = True
         For Each Grupo In Modelo.Agrupar(Linhas)
