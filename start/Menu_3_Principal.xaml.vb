@@ -57,6 +57,10 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Escritorio, "Licenças", "Licencas", Function() If(Ambiente.Fiscal.Geral.Executando_Fiscal, New Tela_Licencas_Fiscal, New Tela_Licencas))
         Entrada(Menu_Principal.Escritorio, "Liberação Corporate Plus", "Liberacao_Corporate_Plus", Function() If(Ambiente.Fiscal.Geral.Executando_Fiscal, New Tela_Informar_Codigo_Liberacao_Corporate_Plus_Fiscal, New Tela_Informar_Codigo_Liberacao_Corporate_Plus))
         Entrada(Menu_Principal.Escritorio, "Usuários Ativos", "Usuarios_Ativos", Function() If(Ambiente.Fiscal.Geral.Executando_Fiscal, New Tela_Usuarios_Ativos_Fiscal, New Tela_Usuarios_Ativos))
+        Entrada(Menu_Principal.Movimento, "NF-e: Contingência SVC-AN", "NFe_Contingencia", Function() New Tela_NFe_Contingencia(S9_Ambiente.Enumerador.Movimento.NFe.NFe_Tipo_Emissao.SVC_AN, S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe))
+        Entrada(Menu_Principal.Movimento, "NF-e: Emissão Normal", "NFe_Contingencia", Function() New Tela_NFe_Contingencia(S9_Ambiente.Enumerador.Movimento.NFe.NFe_Tipo_Emissao.Normal, S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe))
+        Entrada(Menu_Principal.Movimento, "NF-e: Inutilizar Numeração", "NFe_Inutilizacao", Function() New Tela_NFe_Inutilizacao(S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe))
+        Entrada(Menu_Principal.Movimento, "NF-e: Situação do Serviço", "NFe_Consulta_Situacao_Servico", Function() New Tela_NFe_Consulta_Situacao_Servico(S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe))
 
         Menu_Principal.Items.Add(SubMenu_Relatorios)
         Entrada(SubMenu_Relatorios, "Plano de Contas", "Relatorio_Plano_Contas", Function() New Tela_Rel_Plano_Contas)

@@ -55,4 +55,28 @@ Public Class NFe_Testes
         Assert.Equal(New Date(2024, 1, 5), Saida.Data_Hora().Value)
     End Sub
 
+    <Fact>
+    Public Sub Inutilizacao_Confere_A_Faixa_E_Monta_O_Pedido()
+        Dim Linha As New NFe_Inutilizacao With {.Modelo = "55", .Serie = 1, .Ano = 24, .Numero_Inicial = 10, .Numero_Final = 5, .Justificativa = "Numeração pulada por falha no sistema"}
+        Assert.Equal("Número Final", Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Incorreto)(Sub() Classe_NFe_Inutilizacao.Validar(Linha)).Nome_Campo)
+        Linha.Numero_Final = 12
+        Classe_NFe_Inutilizacao.Validar(Linha)
+        Dim N As XNamespace = Namespace_NFe
+        Dim XML = Classe_NFe_Inutilizacao.Montar_XML_Inutilizacao(Linha, "SP", "12345678000195", True)
+        Assert.Equal("ID35241234567800019555001000000010000000012", XML.Descendants(N + "infInut").First().Attribute("Id").Value)
+        Assert.Equal("INUTILIZAR", XML.Descendants(N + "xServ").First().Value)
+    End Sub
+
+    <Fact>
+    Public Sub Consulta_Do_Servico_Pede_E_Le_O_Status()
+        Dim N As XNamespace = Namespace_NFe
+        Dim Pedido = Classe_NFe_Consulta_Situacao_Servico.Montar_XML_Consulta("MG", False)
+        Assert.Equal("31", Pedido.Descendants(N + "cUF").First().Value)
+        Assert.Equal("2", Pedido.Descendants(N + "tpAmb").First().Value)
+        Dim Resposta = Classe_NFe_Consulta_Situacao_Servico.Retorno_Status_Servico.Ler(
+            "<retConsStatServ xmlns=""http://www.portalfiscal.inf.br/nfe"" versao=""4.00""><cStat>107</cStat><xMotivo>Serviço em Operação</xMotivo><tMed>1</tMed></retConsStatServ>")
+        Assert.Equal(107, Resposta.cStat)
+        Assert.Equal(1, Resposta.tMed)
+    End Sub
+
 End Class

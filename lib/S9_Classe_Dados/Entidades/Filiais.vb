@@ -176,4 +176,59 @@ Public Class Filiais
         End Set
     End Property
 
+    ''' <summary>The branch's CNPJ (issuer of its fiscal documents).</summary>
+    Private _CNPJ As String
+    Public Property CNPJ As String
+        Get
+            Return _CNPJ
+        End Get
+        Set(value As String)
+            SetProperty(_CNPJ, value)
+        End Set
+    End Property
+
+    ''' <summary>The branch's state registration.</summary>
+    Private _IE As String
+    Public Property IE As String
+        Get
+            Return _IE
+        End Get
+        Set(value As String)
+            SetProperty(_IE, value)
+        End Set
+    End Property
+
+    ''' <summary>The issuing mode (tpEmis) of the branch's NF-e.</summary>
+    Private _NFe_Tipo_Emissao As Integer
+    Public Property NFe_Tipo_Emissao As Integer
+        Get
+            Return _NFe_Tipo_Emissao
+        End Get
+        Set(value As Integer)
+            SetProperty(_NFe_Tipo_Emissao, value)
+        End Set
+    End Property
+
+    ''' <summary>The issuing mode (tpEmis) of the branch's NFC-e.</summary>
+    Private _NFCe_Tipo_Emissao As Integer
+    Public Property NFCe_Tipo_Emissao As Integer
+        Get
+            Return _NFCe_Tipo_Emissao
+        End Get
+        Set(value As Integer)
+            SetProperty(_NFCe_Tipo_Emissao, value)
+        End Set
+    End Property
+
+    ''' <summary>The branch issues its notes in the production environment (otherwise in homologation).</summary>
+    Private _NFe_Producao As Boolean
+    Public Property NFe_Producao As Boolean
+        Get
+            Return _NFe_Producao
+        End Get
+        Set(value As Boolean)
+            SetProperty(_NFe_Producao, value)
+        End Set
+    End Property
+
 End Class

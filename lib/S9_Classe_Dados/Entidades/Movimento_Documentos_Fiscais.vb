@@ -136,4 +136,15 @@ Public Class Movimento_Documentos_Fiscais
         End Set
     End Property
 
+    ''' <summary>The document (a fiscal coupon) was cancelled.</summary>
+    Private _Documento_Cancelado As Boolean
+    Public Property Documento_Cancelado As Boolean
+        Get
+            Return _Documento_Cancelado
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Documento_Cancelado, value)
+        End Set
+    End Property
+
 End Class

@@ -27,6 +27,12 @@ Public Interface IImpressorasFiscais
 
     Sub Abre_Gaveta()
 
+    ''' <summary>Totals the open coupon with the discount (Desconto, an amount) on its subtotal.</summary>
+    Sub Totaliza_Cupom(Desconto As Decimal)
+
+    ''' <summary>Cancels the open coupon, or the last one closed.</summary>
+    Sub Cancela_Cupom()
+
     ''' <summary>Prints the lines in the management report Indice.</summary>
     Sub Imprime_Gerencial(Indice As Integer, Linhas As IEnumerable(Of String))
 

@@ -74,6 +74,14 @@ Public Class Impressora_Fiscal
         Throw New ImpressoraFiscalException(SEM_IMPRESSORA)
     End Sub
 
+    Public Sub Totaliza_Cupom(Desconto As Decimal) Implements IImpressorasFiscais.Totaliza_Cupom
+        Throw New ImpressoraFiscalException(SEM_IMPRESSORA)
+    End Sub
+
+    Public Sub Cancela_Cupom() Implements IImpressorasFiscais.Cancela_Cupom
+        Throw New ImpressoraFiscalException(SEM_IMPRESSORA)
+    End Sub
+
     Public Sub Imprime_Gerencial(Indice As Integer, Linhas As IEnumerable(Of String)) Implements IImpressorasFiscais.Imprime_Gerencial
         Throw New ImpressoraFiscalException(SEM_IMPRESSORA)
     End Sub

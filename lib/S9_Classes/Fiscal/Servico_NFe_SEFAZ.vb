@@ -26,7 +26,7 @@ Public Class Servico_NFe_SEFAZ
     End Function
 
     ''' <summary>Asks the status of the service of the state; returns retConsStatServ.</summary>
-    Public Function Consultar_Status_Servico(UF As String, Ambiente_Producao As Boolean, Modelo As String) As String
+    Public Function Consultar_Status_Servico(XML_Consulta As String, UF As String, Ambiente_Producao As Boolean, Modelo As String) As String
         Throw New Sem_Comunicacao("NFeStatusServico4")
     End Function
 
