@@ -376,4 +376,64 @@ Public Class View_Movimento_Prod_Serv
         End Set
     End Property
 
+    Private _Ordem_CFOP_Prod_NF As Integer
+    Public Property Ordem_CFOP_Prod_NF As Integer
+        Get
+            Return _Ordem_CFOP_Prod_NF
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_CFOP_Prod_NF, value)
+        End Set
+    End Property
+
+    Private _Ordem_CFOP_Serv_NF As Integer
+    Public Property Ordem_CFOP_Serv_NF As Integer
+        Get
+            Return _Ordem_CFOP_Serv_NF
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_CFOP_Serv_NF, value)
+        End Set
+    End Property
+
+    Private _Codigo_CFOP_Prod_NF As String
+    Public Property Codigo_CFOP_Prod_NF As String
+        Get
+            Return _Codigo_CFOP_Prod_NF
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_CFOP_Prod_NF, value)
+        End Set
+    End Property
+
+    Private _Codigo_CFOP_Serv_NF As String
+    Public Property Codigo_CFOP_Serv_NF As String
+        Get
+            Return _Codigo_CFOP_Serv_NF
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_CFOP_Serv_NF, value)
+        End Set
+    End Property
+
+    Private _Nome_CFOP_Prod_NF As String
+    Public Property Nome_CFOP_Prod_NF As String
+        Get
+            Return _Nome_CFOP_Prod_NF
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_CFOP_Prod_NF, value)
+        End Set
+    End Property
+
+    Private _Nome_CFOP_Serv_NF As String
+    Public Property Nome_CFOP_Serv_NF As String
+        Get
+            Return _Nome_CFOP_Serv_NF
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_CFOP_Serv_NF, value)
+        End Set
+    End Property
+
 End Class

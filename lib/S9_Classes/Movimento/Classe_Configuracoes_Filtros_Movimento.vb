@@ -84,6 +84,7 @@ Public Class Classe_Configuracoes_Filtros_Movimento
         Somente_NFe_NFCe_Cupom_Fiscal = False : Somente_Nota_Ao_Consumidor = False
         Tipo_Normal = True : Tipo_Grade = True : Tipo_Lote = True : Tipo_Serie = True : Tipo_Edicao = True : Tipo_Servico = True
         Tipo_Operacao_Pedido_Compra = False : Tipo_Operacao_Venda_Entrega_Futura = False
+        Detalhe_1 = "" : Detalhe_2 = "" : Detalhe_3 = "" : Detalhe_4 = "" : Detalhe_5 = "" : Detalhe_6 = "" : Detalhe_7 = "" : Detalhe_8 = ""
     End Sub
 
     ''' <summary>
@@ -356,4 +357,84 @@ Public Class Classe_Configuracoes_Filtros_Movimento
             Gravar(value)
         End Set
     End Property
+    ''' <summary>Text the service order's detail 1 must hold (service order searches).</summary>
+    Public Property Detalhe_1 As String
+        Get
+            Return Ler("")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    ''' <summary>Text the service order's detail 2 must hold (service order searches).</summary>
+    Public Property Detalhe_2 As String
+        Get
+            Return Ler("")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    ''' <summary>Text the service order's detail 3 must hold (service order searches).</summary>
+    Public Property Detalhe_3 As String
+        Get
+            Return Ler("")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    ''' <summary>Text the service order's detail 4 must hold (service order searches).</summary>
+    Public Property Detalhe_4 As String
+        Get
+            Return Ler("")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    ''' <summary>Text the service order's detail 5 must hold (service order searches).</summary>
+    Public Property Detalhe_5 As String
+        Get
+            Return Ler("")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    ''' <summary>Text the service order's detail 6 must hold (service order searches).</summary>
+    Public Property Detalhe_6 As String
+        Get
+            Return Ler("")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    ''' <summary>Text the service order's detail 7 must hold (service order searches).</summary>
+    Public Property Detalhe_7 As String
+        Get
+            Return Ler("")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    ''' <summary>Text the service order's detail 8 must hold (service order searches).</summary>
+    Public Property Detalhe_8 As String
+        Get
+            Return Ler("")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
 End Class

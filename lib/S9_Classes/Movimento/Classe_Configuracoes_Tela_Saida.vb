@@ -16,7 +16,32 @@ Public Class Classe_Configuracoes_Tela_Saida
 
     Public Sub New(Tipo_Tela As Enumerador.Movimento.Telas.Telas_Movimento)
         MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID, Filial_Atual_Ordem(), 0, Tipo_Tela.ToString.ToUpper, "", True)
+        Me.Tipo_Tela = Tipo_Tela
     End Sub
+
+    ''' <summary>The screen the settings belong to.</summary>
+    Public ReadOnly Property Tipo_Tela As Enumerador.Movimento.Telas.Telas_Movimento
+
+    ''' <summary>Whether the screen shows its fiscal options (printer and fiscal documents).</summary>
+    Public Property VISIVEL_FISCAL As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar_Campo(value)
+        End Set
+    End Property
+
+    ''' <summary>The text printed on the promissory notes of the sale's installments.</summary>
+    Public Property IMPRIMIR_NOTA_PROMISSORIA_TEXTO As String
+        Get
+            Return Ler("")
+        End Get
+        Set(value As String)
+            Gravar_Campo(value)
+        End Set
+    End Property
+
 
     Private Shared Function Filial_Atual_Ordem() As Integer
         If Ambiente.Filial_Atual.Instancia Is Nothing Then Return 0
@@ -27,8 +52,13 @@ Public Class Classe_Configuracoes_Tela_Saida
         Return Valor_Campo_Tipado(Campo, Padrao)
     End Function
 
-    Protected Sub Gravar(Valor As Object, <CallerMemberName> Optional Campo As String = Nothing)
+    Protected Sub Gravar_Campo(Valor As Object, <CallerMemberName> Optional Campo As String = Nothing)
         Valor_Campo(Campo) = Valor
+    End Sub
+
+    ''' <summary>Writes the changed settings.</summary>
+    Public Sub Gravar()
+        Gravar_Lista_Sync()
     End Sub
 
     ''' <summary>The kinds of operation (Operacoes.Tipo) the screen may use; empty allows all.</summary>
@@ -65,7 +95,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -74,7 +104,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -83,7 +113,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -92,7 +122,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -101,7 +131,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -110,7 +140,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -119,7 +149,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -128,7 +158,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -137,7 +167,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -146,7 +176,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -155,7 +185,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -164,7 +194,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -173,7 +203,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -182,7 +212,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -191,7 +221,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -200,7 +230,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -209,7 +239,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -218,7 +248,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -227,7 +257,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -236,7 +266,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -245,7 +275,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -254,7 +284,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler("")
         End Get
         Set(value As String)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -263,7 +293,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -272,7 +302,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler("")
         End Get
         Set(value As String)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -281,7 +311,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -290,7 +320,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -299,7 +329,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -308,7 +338,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -317,7 +347,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -326,7 +356,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -335,7 +365,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -344,7 +374,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -353,7 +383,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -362,7 +392,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -371,7 +401,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -380,7 +410,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -389,7 +419,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler("")
         End Get
         Set(value As String)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -398,7 +428,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -407,7 +437,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -416,7 +446,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -425,7 +455,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -434,7 +464,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -443,7 +473,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -452,7 +482,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -461,7 +491,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -470,7 +500,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler("")
         End Get
         Set(value As String)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -479,7 +509,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -488,7 +518,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -497,7 +527,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -506,7 +536,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -515,7 +545,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler("")
         End Get
         Set(value As String)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -524,7 +554,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler("")
         End Get
         Set(value As String)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -533,7 +563,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -542,7 +572,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -551,7 +581,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -560,7 +590,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -569,7 +599,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -578,7 +608,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -587,7 +617,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -596,7 +626,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -605,7 +635,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -614,7 +644,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -623,7 +653,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -632,7 +662,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -641,7 +671,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -650,7 +680,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler("")
         End Get
         Set(value As String)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -659,7 +689,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -668,7 +698,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -677,7 +707,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -686,7 +716,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -695,7 +725,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -704,7 +734,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -713,7 +743,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -722,7 +752,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -731,7 +761,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -740,7 +770,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -749,7 +779,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -758,7 +788,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -767,7 +797,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -776,7 +806,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -785,7 +815,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -794,7 +824,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler("")
         End Get
         Set(value As String)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -803,7 +833,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler("")
         End Get
         Set(value As String)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -812,7 +842,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -821,7 +851,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -830,7 +860,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -839,7 +869,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -848,7 +878,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -857,7 +887,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -866,7 +896,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -875,7 +905,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -884,7 +914,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -893,7 +923,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -902,7 +932,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -911,7 +941,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -920,7 +950,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -929,7 +959,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -938,7 +968,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -947,7 +977,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -956,7 +986,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -965,7 +995,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -974,7 +1004,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -983,7 +1013,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -992,7 +1022,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1001,7 +1031,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler("")
         End Get
         Set(value As String)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1010,7 +1040,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1019,7 +1049,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1028,7 +1058,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1037,7 +1067,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1046,7 +1076,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1055,7 +1085,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1064,7 +1094,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1073,7 +1103,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1082,7 +1112,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1091,7 +1121,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1100,7 +1130,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1109,7 +1139,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1118,7 +1148,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1127,7 +1157,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1136,7 +1166,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1145,7 +1175,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1154,7 +1184,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1163,7 +1193,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1172,7 +1202,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1181,7 +1211,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1190,7 +1220,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1199,7 +1229,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1208,7 +1238,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1217,7 +1247,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1226,7 +1256,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1235,7 +1265,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1244,7 +1274,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1253,7 +1283,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1262,7 +1292,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1271,7 +1301,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1280,7 +1310,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1289,7 +1319,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1298,7 +1328,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1307,7 +1337,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1316,7 +1346,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1325,7 +1355,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1334,7 +1364,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1343,7 +1373,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1352,7 +1382,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 
@@ -1361,7 +1391,7 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(False)
         End Get
         Set(value As Boolean)
-            Gravar(value)
+            Gravar_Campo(value)
         End Set
     End Property
 End Class

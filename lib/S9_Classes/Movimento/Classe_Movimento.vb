@@ -19,6 +19,8 @@ Public MustInherit Class Classe_Movimento
     Private _Configuracoes_Movimento As Classe_Configuracoes_Tela_Saida
     Private _Permissoes_Movimento As Classe_Movimento_Saidas_Permissoes_Func
     Private _Controlador_Filtros As Classe_Configuracoes_Filtros_Movimento
+    Private _Controlador_Movimento_NFe As Classe_Movimento_NFe
+    Private _Controlador_Formas_Recebimento_Pagamento As Classe_Formas_Recebimento_Pagamento_v2
     Private _Texto_Pesquisa As String = ""
     Private _Controlador_Cli_For As Classe_Cli_For_Movimento
     Private _Controlador_Comissionado As Classe_Cli_For_Movimento
@@ -168,6 +170,35 @@ Public MustInherit Class Classe_Movimento
     Protected Overridable Function Criar_Permissoes() As Classe_Movimento_Saidas_Permissoes_Func
         Return New Classe_Movimento_Saidas_Permissoes_Func
     End Function
+
+    ''' <summary>The electronic note (NF-e, or NFC-e on the consumer sale screens) of the movement.</summary>
+    Public ReadOnly Property Controlador_Movimento_NFe As Classe_Movimento_NFe
+        Get
+            If _Controlador_Movimento_NFe Is Nothing Then
+                Dim Documento = If(_Tipo_Tela = S9_Ambiente.Enumerador.Movimento.Telas.Telas_Movimento.Saida_NFCe OrElse
+                                   _Tipo_Tela = S9_Ambiente.Enumerador.Movimento.Telas.Telas_Movimento.Tela_Saida_NFCe_Fiscal,
+                                   S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFCe, S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe)
+                _Controlador_Movimento_NFe = New Classe_Movimento_NFe(Me, Documento)
+            End If
+            Return _Controlador_Movimento_NFe
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The receipt (sale) or payment (purchase) of the movement's accounts, for its customer or
+    ''' supplier and branch.
+    ''' </summary>
+    Public ReadOnly Property Controlador_Formas_Recebimento_Pagamento As Classe_Formas_Recebimento_Pagamento_v2
+        Get
+            If _Controlador_Formas_Recebimento_Pagamento Is Nothing Then
+                _Controlador_Formas_Recebimento_Pagamento = New Classe_Formas_Recebimento_Pagamento_v2(
+                    If(Entrada_Saida_Enum = Tipos_Operacao.Entrada, Financeiro.Pagar_Receber.Pagar, Financeiro.Pagar_Receber.Receber),
+                    If(Entrada_Saida_Enum = Tipos_Operacao.Entrada, Financeiro.Tela_De_Origem.Entradas, Financeiro.Tela_De_Origem.Movimento),
+                    If(Linha Is Nothing, 0, Linha.Ordem_Cli_For), If(Linha Is Nothing, 0, Linha.Ordem_Filial))
+            End If
+            Return _Controlador_Formas_Recebimento_Pagamento
+        End Get
+    End Property
 
     Protected Overridable Function Criar_Controlador_Operacoes() As Classe_Operacoes_Movimento
         If Entrada_Saida_Enum = Tipos_Operacao.Entrada Then Return New Classe_Operacoes_Movimento_Entrada

@@ -1,3 +1,4 @@
+Imports S9_Classe_Dados
 Imports S9_Ambiente.Enumerador
 Imports S9_Ambiente.Enumerador.Movimento.Telas
 
@@ -7,6 +8,93 @@ Imports S9_Ambiente.Enumerador.Movimento.Telas
 ''' </summary>
 Public Class Classe_Saida_Tela_Ordem_Servico
     Inherits Classe_Movimento(Of Movimento_Item_Saida, Classe_Movimento_Item_Saida_Tela_Ordem_Servico)
+
+    ''' <summary>The eight descriptive details of a service order (Movimento_Ordem_Servico.Detalhe_1 ...).</summary>
+    Public Enum Detalhes_OS
+        Detalhe_1 = 1
+        Detalhe_2 = 2
+        Detalhe_3 = 3
+        Detalhe_4 = 4
+        Detalhe_5 = 5
+        Detalhe_6 = 6
+        Detalhe_7 = 7
+        Detalhe_8 = 8
+    End Enum
+
+    Private _Controlador_Movimento_Ordem_Servico As Classe_Movimento_Ordem_Servico
+
+    ''' <summary>The service order data of the movement.</summary>
+    Public ReadOnly Property Controlador_Movimento_Ordem_Servico As Classe_Movimento_Ordem_Servico
+        Get
+            If _Controlador_Movimento_Ordem_Servico Is Nothing Then _Controlador_Movimento_Ordem_Servico = New Classe_Movimento_Ordem_Servico
+            Return _Controlador_Movimento_Ordem_Servico
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Whether another service order, not yet closed, already has the text in the detail (the same
+    ''' equipment brought in twice).
+    ''' </summary>
+    Public Function Existe_OS_Detalhe(Detalhe As Detalhes_OS, Texto As String) As Boolean
+        If String.IsNullOrWhiteSpace(Texto) Then Return False
+        Dim Valor = Texto.Trim
+        Dim Atual = If(Linha Is Nothing, 0, Linha.Ordem)
+        Dim Abertas = Contexto_Lista.Set(Of Movimento_Ordem_Servico)().Where(Function(O) O.Ordem_Movimento <> Atual AndAlso (O.Fechada Is Nothing OrElse O.Fechada <> "S"))
+        Select Case Detalhe
+            Case Detalhes_OS.Detalhe_1 : Return Abertas.Any(Function(O) O.Detalhe_1 = Valor)
+            Case Detalhes_OS.Detalhe_2 : Return Abertas.Any(Function(O) O.Detalhe_2 = Valor)
+            Case Detalhes_OS.Detalhe_3 : Return Abertas.Any(Function(O) O.Detalhe_3 = Valor)
+            Case Detalhes_OS.Detalhe_4 : Return Abertas.Any(Function(O) O.Detalhe_4 = Valor)
+            Case Detalhes_OS.Detalhe_5 : Return Abertas.Any(Function(O) O.Detalhe_5 = Valor)
+            Case Detalhes_OS.Detalhe_6 : Return Abertas.Any(Function(O) O.Detalhe_6 = Valor)
+            Case Detalhes_OS.Detalhe_7 : Return Abertas.Any(Function(O) O.Detalhe_7 = Valor)
+            Case Else : Return Abertas.Any(Function(O) O.Detalhe_8 = Valor)
+        End Select
+    End Function
+
+    ''' <summary>
+    ''' The movement search, kept to the service orders whose details hold the texts of the filters'
+    ''' Detalhe_1 ... Detalhe_8.
+    ''' </summary>
+    Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
+        Dim Consulta = DirectCast(MyBase.Monta_Query_Pro(Contexto_Pesquisa), IQueryable(Of View_Movimento_Pesquisa))
+        Dim Ordens As IQueryable(Of Movimento_Ordem_Servico) = Contexto_Pesquisa.Set(Of Movimento_Ordem_Servico)()
+        Dim F = Controlador_Filtros
+        Dim D1 = F.Detalhe_1, D2 = F.Detalhe_2, D3 = F.Detalhe_3, D4 = F.Detalhe_4, D5 = F.Detalhe_5, D6 = F.Detalhe_6, D7 = F.Detalhe_7, D8 = F.Detalhe_8
+        If {D1, D2, D3, D4, D5, D6, D7, D8}.All(Function(D) String.IsNullOrWhiteSpace(D)) Then Return Consulta
+        If D1 <> "" Then Ordens = Ordens.Where(Function(O) O.Detalhe_1.Contains(D1))
+        If D2 <> "" Then Ordens = Ordens.Where(Function(O) O.Detalhe_2.Contains(D2))
+        If D3 <> "" Then Ordens = Ordens.Where(Function(O) O.Detalhe_3.Contains(D3))
+        If D4 <> "" Then Ordens = Ordens.Where(Function(O) O.Detalhe_4.Contains(D4))
+        If D5 <> "" Then Ordens = Ordens.Where(Function(O) O.Detalhe_5.Contains(D5))
+        If D6 <> "" Then Ordens = Ordens.Where(Function(O) O.Detalhe_6.Contains(D6))
+        If D7 <> "" Then Ordens = Ordens.Where(Function(O) O.Detalhe_7.Contains(D7))
+        If D8 <> "" Then Ordens = Ordens.Where(Function(O) O.Detalhe_8.Contains(D8))
+        Dim Movimentos = Ordens.Select(Function(O) O.Ordem_Movimento)
+        Return Consulta.Where(Function(M) Movimentos.Contains(M.Ordem_Movimento))
+    End Function
+
+    ''' <summary>A new service order: the movement and its order data.</summary>
+    Public Overrides Sub Nova_Linha()
+        MyBase.Nova_Linha()
+        Controlador_Movimento_Ordem_Servico.Nova_Linha()
+    End Sub
+
+    ''' <summary>Reads the movement with its items and its order data.</summary>
+    Public Overrides Function Acha1(Ordem As Long, Optional Incluir As String() = Nothing, Optional Novo_Contexto As Boolean = False) As Boolean
+        If Not MyBase.Acha1(Ordem, Incluir, Novo_Contexto) Then Return False
+        Controlador_Movimento_Ordem_Servico.Acha1_Movimento(Linha.Ordem)
+        Return True
+    End Function
+
+    ''' <summary>Writes the movement and then its order data, tied to it.</summary>
+    Public Overrides Sub Gravar_Linha()
+        MyBase.Gravar_Linha()
+        If Linha.Ordem <> 0 AndAlso Controlador_Movimento_Ordem_Servico.Linha IsNot Nothing Then
+            Controlador_Movimento_Ordem_Servico.Linha.Ordem_Movimento = Linha.Ordem
+            Controlador_Movimento_Ordem_Servico.Gravar_Linha()
+        End If
+    End Sub
 
     Public Sub New()
         MyBase.New(Telas_Movimento.Saida_Servico, New Classe_Movimento_Item_Saida_Tela_Ordem_Servico)

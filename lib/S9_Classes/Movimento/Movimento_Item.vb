@@ -24,6 +24,9 @@ Public Class Movimento_Item
     Private _Detalhe_Comissionado As Detalhes_Sub_Tabela(Of Funcionarios)
     Private _Detalhe_Tecnico1 As Detalhes_Sub_Tabela(Of Funcionarios)
     Private _Detalhe_Tecnico2 As Detalhes_Sub_Tabela(Of Funcionarios)
+    Private _Controlador_Prod_Serv As Classe_ProdServ
+    Private _Detalhe_CFOP_Prod_NF As Detalhes_Sub_Tabela(Of CFOP)
+    Private _Detalhe_CFOP_Serv_NF As Detalhes_Sub_Tabela(Of CFOP)
 
     Public Sub New()
         Me.New(New View_Movimento_Prod_Serv)
@@ -232,6 +235,63 @@ Public Class Movimento_Item
         Envia_Propriedade_Alterada("Preco_Total_Sem_Desconto")
         Envia_Propriedade_Alterada("Preco_Total_Com_Desconto")
     End Sub
+#End Region
+
+#Region "Produto e CFOP"
+    ''' <summary>The product or service of the item (Linha_Banco_Dados.Ordem_Prod_Serv), read on first use.</summary>
+    Public ReadOnly Property Controlador_Prod_Serv As Classe_ProdServ
+        Get
+            If _Controlador_Prod_Serv Is Nothing Then
+                _Controlador_Prod_Serv = New Classe_ProdServ
+                If _Linha_Banco_Dados.Ordem_Prod_Serv.HasValue Then _Controlador_Prod_Serv.Acha1(_Linha_Banco_Dados.Ordem_Prod_Serv.Value)
+            End If
+            Return _Controlador_Prod_Serv
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Makes the product of the code (the product's or its complete grade code) the item's one,
+    ''' with its code and name; False when none has it.
+    ''' </summary>
+    Public Function Acha_Produto(Codigo As String) As Boolean
+        If String.IsNullOrWhiteSpace(Codigo) Then Return False
+        Dim Texto = Codigo.Trim
+        If Not Controlador_Prod_Serv.Acha1(Function(P) P.Codigo = Texto) Then Return False
+        With Controlador_Prod_Serv.Linha
+            _Linha_Banco_Dados.Ordem_Prod_Serv = .Ordem
+            _Linha_Banco_Dados.Codigo = .Codigo
+            _Linha_Banco_Dados.Nome = .Nome
+        End With
+        Envia_Propriedade_Alterada("Linha_Banco_Dados")
+        Return True
+    End Function
+
+    ''' <summary>The item's CFOP on notes, for a product (Linha_Banco_Dados.Ordem_CFOP_Prod_NF).</summary>
+    Public ReadOnly Property Detalhe_CFOP_Prod_NF As Detalhes_Sub_Tabela(Of CFOP)
+        Get
+            If _Detalhe_CFOP_Prod_NF Is Nothing Then
+                _Detalhe_CFOP_Prod_NF = Criar_Detalhe_CFOP(_Linha_Banco_Dados.Ordem_CFOP_Prod_NF, Sub(Ordem) _Linha_Banco_Dados.Ordem_CFOP_Prod_NF = Ordem)
+            End If
+            Return _Detalhe_CFOP_Prod_NF
+        End Get
+    End Property
+
+    ''' <summary>The item's CFOP on notes, for a service (Linha_Banco_Dados.Ordem_CFOP_Serv_NF).</summary>
+    Public ReadOnly Property Detalhe_CFOP_Serv_NF As Detalhes_Sub_Tabela(Of CFOP)
+        Get
+            If _Detalhe_CFOP_Serv_NF Is Nothing Then
+                _Detalhe_CFOP_Serv_NF = Criar_Detalhe_CFOP(_Linha_Banco_Dados.Ordem_CFOP_Serv_NF, Sub(Ordem) _Linha_Banco_Dados.Ordem_CFOP_Serv_NF = Ordem)
+            End If
+            Return _Detalhe_CFOP_Serv_NF
+        End Get
+    End Property
+
+    Private Shared Function Criar_Detalhe_CFOP(Ordem As Integer, Gravar As Action(Of Integer)) As Detalhes_Sub_Tabela(Of CFOP)
+        Dim Detalhe As New Detalhes_Sub_Tabela(Of CFOP)(S9DbContext.Conexao, "Codigo", "Nome", "Ordem", 0, Function(C) Not C.Inativo)
+        If Ordem <> 0 Then Detalhe.Valor_Salvar = Ordem
+        AddHandler Detalhe.Valor_SalvarChanged, Sub() Gravar(CInt(If(Detalhe.Valor_Salvar, 0)))
+        Return Detalhe
+    End Function
 #End Region
 
 #Region "Vendedores"
