@@ -1,48 +1,90 @@
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
-''' Row of the table Agenda.
+''' Row of the table Agenda: an entry of the contacts agenda (a person or company: address, phone, e-mail, birth
+''' date, group, area) of the employee who wrote it, seen by him and by the employees of its permissions
+''' (View_Agenda_Funcionarios); its people to talk to are Agenda_Contatos.
 ''' </summary>
 Public Class Agenda
-    Inherits BindableBase
+    Inherits Agenda_Detalhes
 
-    Private _Ordem As Integer
-    Public Property Ordem As Integer
+    Private _Endereco As String
+    Public Property Endereco As String
         Get
-            Return _Ordem
+            Return _Endereco
         End Get
-        Set(value As Integer)
-            SetProperty(_Ordem, value)
+        Set(value As String)
+            SetProperty(_Endereco, value)
         End Set
     End Property
 
-    Private _Cidade As String
-    Public Property Cidade As String
+    Private _Bairro As String
+    Public Property Bairro As String
         Get
-            Return _Cidade
+            Return _Bairro
         End Get
         Set(value As String)
-            SetProperty(_Cidade, value)
+            SetProperty(_Bairro, value)
         End Set
     End Property
 
-    Private _Nome As String
-    Public Property Nome As String
+    Private _CEP As String
+    Public Property CEP As String
         Get
-            Return _Nome
+            Return _CEP
         End Get
         Set(value As String)
-            SetProperty(_Nome, value)
+            SetProperty(_CEP, value)
         End Set
     End Property
 
-    Private _UF As String
-    Public Property UF As String
+    Private _Nascimento As Date?
+    Public Property Nascimento As Date?
         Get
-            Return _UF
+            Return _Nascimento
+        End Get
+        Set(value As Date?)
+            SetProperty(_Nascimento, value)
+        End Set
+    End Property
+
+    Private _Internet As String
+    Public Property Internet As String
+        Get
+            Return _Internet
         End Get
         Set(value As String)
-            SetProperty(_UF, value)
+            SetProperty(_Internet, value)
+        End Set
+    End Property
+
+    Private _Obs As String
+    Public Property Obs As String
+        Get
+            Return _Obs
+        End Get
+        Set(value As String)
+            SetProperty(_Obs, value)
+        End Set
+    End Property
+
+    Private _Grupo As String
+    Public Property Grupo As String
+        Get
+            Return _Grupo
+        End Get
+        Set(value As String)
+            SetProperty(_Grupo, value)
+        End Set
+    End Property
+
+    Private _Data_Cadastro As Date
+    Public Property Data_Cadastro As Date
+        Get
+            Return _Data_Cadastro
+        End Get
+        Set(value As Date)
+            SetProperty(_Data_Cadastro, value)
         End Set
     End Property
 
