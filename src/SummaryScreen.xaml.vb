@@ -9,7 +9,7 @@ Public Class SummaryScreen
 
     Private Sub Operacao_Clicou_Lupa(sender As Object, e As RoutedEventArgs) Handles Operacao_Busca.Clicou_Lupa, Operacao_Devolucao_Busca.Clicou_Lupa, Operacao_Consignacao_Busca.Clicou_Lupa
 
-        Dim Tela = JaltaRio_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of Tela_Consignacao_Acerto)(Me, Nothing)
+        Dim Tela = JaltaRio_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of DockableScreen3)(Me, Nothing)
         If Tela Is Nothing OrElse DataContext Is Nothing Then Exit Sub
 
         Dim Campo = DirectCast(sender, JaltaRioTextBox)
