@@ -427,4 +427,54 @@ Public Class Financeiro_Contas
         End Set
     End Property
 
+    Private _Conta_Prevista As Boolean
+    Public Property Conta_Prevista As Boolean
+        Get
+            Return _Conta_Prevista
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Conta_Prevista, value)
+        End Set
+    End Property
+
+    Private _Motivo_Cancelamento As String
+    Public Property Motivo_Cancelamento As String
+        Get
+            Return _Motivo_Cancelamento
+        End Get
+        Set(value As String)
+            SetProperty(_Motivo_Cancelamento, value)
+        End Set
+    End Property
+
+    Private _Data_Cancelamento As Date?
+    Public Property Data_Cancelamento As Date?
+        Get
+            Return _Data_Cancelamento
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data_Cancelamento, value)
+        End Set
+    End Property
+
+    Private _Ordem_Administradora_Cartao As Integer
+    Public Property Ordem_Administradora_Cartao As Integer
+        Get
+            Return _Ordem_Administradora_Cartao
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Administradora_Cartao, value)
+        End Set
+    End Property
+
+    Private _Ordem_Banco As Integer
+    Public Property Ordem_Banco As Integer
+        Get
+            Return _Ordem_Banco
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Banco, value)
+        End Set
+    End Property
+
 End Class

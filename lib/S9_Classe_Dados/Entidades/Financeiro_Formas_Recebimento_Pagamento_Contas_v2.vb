@@ -176,4 +176,14 @@ Public Class Financeiro_Formas_Recebimento_Pagamento_Contas_v2
         End Set
     End Property
 
+    Private _Valor_Taxa As Decimal
+    Public Property Valor_Taxa As Decimal
+        Get
+            Return _Valor_Taxa
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Valor_Taxa, value)
+        End Set
+    End Property
+
 End Class

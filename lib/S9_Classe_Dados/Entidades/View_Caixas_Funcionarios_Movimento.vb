@@ -26,4 +26,34 @@ Public Class View_Caixas_Funcionarios_Movimento
         End Set
     End Property
 
+    Private _Ordem_Caixa As Integer
+    Public Property Ordem_Caixa As Integer
+        Get
+            Return _Ordem_Caixa
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Caixa, value)
+        End Set
+    End Property
+
+    Private _Ordem_Funcionario As Integer
+    Public Property Ordem_Funcionario As Integer
+        Get
+            Return _Ordem_Funcionario
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Funcionario, value)
+        End Set
+    End Property
+
+    Private _Nome_Funcionario As String
+    Public Property Nome_Funcionario As String
+        Get
+            Return _Nome_Funcionario
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Funcionario, value)
+        End Set
+    End Property
+
 End Class

@@ -31,6 +31,9 @@ Public Class Classe_Financeiro_Contas_Filtros_v2
     Public ReadOnly Property Detalhe_Conta_Bancaria As New Detalhes_Sub_Tabela(Of Contas_Bancarias, Financeiro_Contas)(Conexao, "Codigo", "Nome", "Ordem")
     Public ReadOnly Property Detalhe_Adm_Cartao As New Detalhes_Sub_Tabela(Of Administradoras_Cartao, Financeiro_Contas)(Conexao, "Codigo", "Nome", "Codigo")
 
+    ''' <summary>The layout of the search these filters belong to (its first fields and group of account kinds).</summary>
+    Public Property Controlador_Financeiro_Contas_Filtros_Configuracoes As Classe_Financeiro_Contas_Filtros_Configuracoes_v2
+
     ''' <summary>Only the accounts of the register in Detalhe_Caixa.</summary>
     Public Property Check_Caixa As Boolean
     ''' <summary>Only the accounts of the bank account in Detalhe_Conta_Bancaria.</summary>

@@ -46,6 +46,7 @@ Public Class Classe_Financeiro_Contas_v2
         MyBase.New(Conexao_Atual, Ambiente.Banco_Dados.Caminho_ArqID)
         _Tipo_RecPag = Tipo_RecPag
         _Tela_Origem = Tela_Origem
+        Pesquisa_Filtro.Controlador_Financeiro_Contas_Filtros_Configuracoes = New Classe_Financeiro_Contas_Filtros_Configuracoes_v2(Tela_Origem.ToString() & "_" & Tipo_RecPag.ToString())
         AddHandler Pesquisa_Concluida, AddressOf Avisar_Fim_Pesquisa
     End Sub
 
@@ -112,12 +113,15 @@ Public Class Classe_Financeiro_Contas_v2
 #Region "Pesquisas"
     ''' <summary>
     ''' The accounts of the search: by the CMC-7 line or account number in Codigo_Digitavel, or by the filters, of
-    ''' the kind of Tipo_RecPag; by due date.
+    ''' the kind of Tipo_RecPag (both kinds when it is neither Pagar nor Receber); by due date.
     ''' </summary>
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
         Dim Consulta As IQueryable(Of Financeiro_Contas) = Contexto_Pesquisa.Set(Of Financeiro_Contas)()
-        Dim Codigo_RecPag = Codigo_Pagar_Receber
-        Consulta = Consulta.Where(Function(C) C.Pagar_Receber = Codigo_RecPag)
+        ' A controller of neither payables nor receivables (Nulo ...) searches both.
+        If _Tipo_RecPag = Pagar_Receber.Pagar OrElse _Tipo_RecPag = Pagar_Receber.Receber Then
+            Dim Codigo_RecPag = Codigo_Pagar_Receber
+            Consulta = Consulta.Where(Function(C) C.Pagar_Receber = Codigo_RecPag)
+        End If
 
         If Tipo_Pesquisa = Tipos_Pesquisa_Financeiro.Pesquisa_Por_Codigo_Interno_De_Barras Then
             Dim Codigo = New String(If(Codigo_Digitavel, "").Where(Function(C) Char.IsDigit(C)).ToArray())

@@ -5,8 +5,10 @@ Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' The card slips of a settlement: Adicionar_Cartao divides Valor into Quantidade_Parcelas monthly installments of
-''' the card administrator chosen (Detalhe_Cartao), the first due a month after Data_Inicial (today when empty).
+''' The card slips of a settlement: Adicionar_Cartao divides Valor into Quantidade_Parcelas installments of the card
+''' administrator chosen (Detalhe_Cartao). When the administrator has branch ranges (Faixas_Cartao), the range of
+''' the branch holding that many installments gives the fee of each and the days it takes to pay the first and the
+''' next ones; with none, the installments fall due monthly from a month after Data_Inicial (today when empty).
 ''' </summary>
 Public Class Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2
     Inherits Classe_Formas_Recebimento_Pagamento_Parcela_v2
@@ -31,11 +33,28 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2
     ''' <summary>The customer of the slips is shown and asked for.</summary>
     Public Property Exibe_Cli_For As Boolean
     Public Property Numero_Cartao As String
+    ''' <summary>The branch the sale is made in (the current one).</summary>
+    Public Property Ordem_Filial As Integer
+    ''' <summary>The branch ranges of the administrator chosen (read when it is chosen).</summary>
+    Public Property Faixas_Cartao As New List(Of Administradoras_Cartao_Filial_Conta)
 
     Public Sub New(Tipo_RecPag As Pagar_Receber)
         MyBase.New(Tipo_RecPag)
         Tipo_Intervalo = Unidade_Medida_Intervalo.Meses
         Intervalo_Parcelas = 1
+        If Ambiente.Filial_Atual.Instancia IsNot Nothing Then Ordem_Filial = CInt(Ambiente.Filial_Atual.Instancia.Ordem)
+        AddHandler Detalhe_Cartao.Valor_SalvarChanged, AddressOf Carregar_Faixas
+    End Sub
+
+    Private Sub Carregar_Faixas()
+        Dim Administradora = CInt(Val(If(Detalhe_Cartao.Valor_Salvar, 0)))
+        If Administradora = 0 OrElse String.IsNullOrWhiteSpace(Conexao) Then
+            Faixas_Cartao = New List(Of Administradoras_Cartao_Filial_Conta)
+            Exit Sub
+        End If
+        Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+            Faixas_Cartao = Contexto.Set(Of Administradoras_Cartao_Filial_Conta)().Where(Function(F) F.Ordem_Administradora_Cartao = Administradora).ToList()
+        End Using
     End Sub
 
     ''' <summary>True when the kind of card of Tipo_Conta is not allowed here.</summary>
@@ -51,9 +70,12 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2
     End Property
 
     ''' <summary>
-    ''' Adds the slips typed: Valor in Quantidade_Parcelas monthly installments (one for debit cards), the first a
-    ''' month after Data_Inicial. Raises Campo_Obrigatorio_Branco for a missing value or card, Valor_Fora_Limites
-    ''' past Cartoes_Maxima_Parcelas, Campo_Incorreto when the kind of card is not allowed.
+    ''' Adds the slips typed: Valor in Quantidade_Parcelas installments (one for debit cards). With branch ranges,
+    ''' the range of Ordem_Filial holding that many installments gives each its fee (Taxa_Adm % of it plus
+    ''' Valor_Fixo) and its due date (Dias_Pagar_Primeira_Parc after Data_Inicial, then Dias_Pagar_Demais_Parc
+    ''' more each); without ranges they fall due monthly from a month after Data_Inicial. Raises
+    ''' Campo_Obrigatorio_Branco for a missing value or card, Valor_Fora_Limites past Cartoes_Maxima_Parcelas,
+    ''' Campo_Incorreto when the kind of card is not allowed or no range of the branch holds that many installments.
     ''' </summary>
     Public Sub Adicionar_Cartao()
         If Tipo_Conta = Tipos_Conta.Cart_o_de_D_bito Then Quantidade_Parcelas = 1
@@ -61,13 +83,25 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2
         If Detalhe_Cartao.Valor_Salvar Is Nothing OrElse Val(Detalhe_Cartao.Valor_Salvar) = 0 Then Throw New Campo_Obrigatorio_Branco("Cartão")
         If Cartao_Atual_Bloqueado Then Throw New Campo_Incorreto("Cartão", "Este tipo de cartão não é aceito aqui.")
 
+        Dim Faixa As Administradoras_Cartao_Filial_Conta = Nothing
+        If Faixas_Cartao IsNot Nothing AndAlso Faixas_Cartao.Count > 0 Then
+            Faixa = Classe_Administradora_Cartoes_Filial.Configuracao_Para(Faixas_Cartao, Ordem_Filial, Quantidade_Parcelas)
+            If Faixa Is Nothing Then Throw New Campo_Incorreto("Parcelas", "Este cartão não aceita " & Quantidade_Parcelas & " parcela(s) nesta filial.")
+        End If
+
         Dim Inicio = Data_Inicial
         Data_Inicial = If(Inicio, Date.Today).Date.AddMonths(1)
         Try
+            Dim Vencimento = If(Inicio, Date.Today).Date
             For Each Parcela In Gerar_Parcelas(Tipo_Conta)
                 Parcela.Ordem_Administradora_Cartao = CInt(Val(Detalhe_Cartao.Valor_Salvar))
                 Parcela.Cartao_Numero = Numero_Cartao
                 Parcela.Ordem_Cli_For = CInt(Val(If(Detalhe_Cliente.Valor_Salvar, 0)))
+                If Faixa IsNot Nothing Then
+                    Vencimento = Vencimento.AddDays(If(Parcela.Numero_Parcela = 1, Faixa.Dias_Pagar_Primeira_Parc, Faixa.Dias_Pagar_Demais_Parc))
+                    Parcela.Data_Vencimento = Vencimento
+                    Parcela.Valor_Taxa = Math.Round(Parcela.Valor * Faixa.Taxa_Adm / 100D + Faixa.Valor_Fixo, 2, MidpointRounding.AwayFromZero)
+                End If
             Next
         Finally
             Data_Inicial = Inicio

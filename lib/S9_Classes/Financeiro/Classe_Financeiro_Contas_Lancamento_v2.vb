@@ -1,0 +1,166 @@
+Imports S9_Ambiente
+Imports S9_Ambiente.Enumerador.Financeiro
+Imports S9_Classe_Dados
+Imports S9_Excecao.Excecoes.Validacao
+Imports S9_Utilitarios_Dados
+
+''' <summary>
+''' The entry of payable or receivable accounts (J062, J063): a new account takes the screen's defaults, is checked
+''' before it is written (customer/supplier, plan of accounts, value, dates), may be cancelled with a reason and
+''' reactivated, and a forecast account may be repeated for the next month. A card receivable falls due the
+''' administrator's days after its issue.
+''' </summary>
+Public Class Classe_Financeiro_Contas_Lancamento_v2
+    Inherits Classe_Financeiro_Contas_v2
+
+    ''' <summary>Where an account passed on came from: a movement or another account.</summary>
+    Public Enum Enum_Tela_Origem_Repasse
+        Movimento
+        Financeiro
+    End Enum
+
+    Public ReadOnly Property Configuracoes As Classe_Financeiro_Contas_Configuracoes_v2
+    Public ReadOnly Property Detalhe_Cartao As New Detalhes_Sub_Tabela(Of Administradoras_Cartao, Financeiro_Contas)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+    Public ReadOnly Property Detalhe_Banco As New Detalhes_Sub_Tabela(Of Bancos, Financeiro_Contas)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+
+    Public Sub New(Tipo_RecPag As Pagar_Receber, Tela_Origem As Tela_De_Origem)
+        MyBase.New(Tipo_RecPag, Tela_Origem)
+        Configuracoes = New Classe_Financeiro_Contas_Configuracoes_v2(Tipo_RecPag, Tela_Origem)
+    End Sub
+
+    Private Shared Function Codigo(Valor As System.Enum) As String
+        Return Classe_Financeiro_Contas_Filtros_v2.Codigo(Valor)
+    End Function
+
+    ''' <summary>A new open account of the kind of the screen, issued today in the current branch.</summary>
+    Public Overrides Sub Nova_Linha()
+        MyBase.Nova_Linha()
+        Preencher_Nova(Linha)
+        Linha = Linha
+    End Sub
+
+    Private Sub Preencher_Nova(Conta As Financeiro_Contas)
+        Conta.Pagar_Receber = Codigo_Pagar_Receber
+        Conta.Situacao = Codigo(Situacao_Conta.Em_Aberto)
+        Conta.Tela_Origem = Tela_Origem.ToString()
+        Conta.Data_Emissao = Date.Today
+        If Ambiente.Filial_Atual.Instancia IsNot Nothing Then Conta.Ordem_Filial = CInt(Ambiente.Filial_Atual.Instancia.Ordem)
+    End Sub
+
+    ''' <summary>Puts the screen's default account (Detalhe_Plano_Contas3_RecDesp of the settings) on the account being typed.</summary>
+    Public Sub Carregar_Dados_Padrao()
+        If Configuracoes.Detalhe_Plano_Contas3_RecDesp.Valor_Salvar IsNot Nothing AndAlso Val(Configuracoes.Detalhe_Plano_Contas3_RecDesp.Valor_Salvar) <> 0 Then
+            Detalhe_Plano_Contas3.Valor_Salvar = Configuracoes.Detalhe_Plano_Contas3_RecDesp.Valor_Salvar
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' A card receivable falls due the days the card administrator (Detalhe_Cartao) takes to pay after the issue
+    ''' date; any other account keeps the due date typed.
+    ''' </summary>
+    Public Sub Calcula_Vencimento()
+        If Linha Is Nothing OrElse Not Linha.Data_Emissao.HasValue Then Exit Sub
+        Dim Administradora = TryCast(Detalhe_Cartao.Linha_Detalhe, Administradoras_Cartao)
+        If Administradora Is Nothing Then Exit Sub
+        Linha.Data_Vencimento = Linha.Data_Emissao.Value.Date.AddDays(Administradora.Dias_Recebimento)
+    End Sub
+
+    ''' <summary>
+    ''' Raises the validation exception of the first field that does not allow the account to be written: no
+    ''' customer/supplier or plan of accounts, no value, no due date or one before the issue date.
+    ''' </summary>
+    Public Sub Validar_Conta()
+        If Linha Is Nothing Then Throw New Campo_Obrigatorio_Branco("Conta")
+        If Detalhe_Cli_For.Valor_Salvar Is Nothing OrElse Val(Detalhe_Cli_For.Valor_Salvar) = 0 Then
+            Throw New Campo_Obrigatorio_Branco(If(Tipo_RecPag = Pagar_Receber.Pagar, "Fornecedor", "Cliente"))
+        End If
+        If Detalhe_Plano_Contas3.Valor_Salvar Is Nothing OrElse Val(Detalhe_Plano_Contas3.Valor_Salvar) = 0 Then Throw New Campo_Obrigatorio_Branco("Plano de Contas")
+        If Linha.Valor_Total <= 0 Then Throw New Campo_Obrigatorio_Branco("Valor")
+        If Not Linha.Data_Vencimento.HasValue Then Throw New Campo_Obrigatorio_Branco("Vencimento")
+        If Linha.Data_Emissao.HasValue AndAlso Linha.Data_Vencimento.Value.Date < Linha.Data_Emissao.Value.Date Then
+            Throw New Campo_Incorreto("Vencimento", "O vencimento não pode ser anterior à emissão.")
+        End If
+    End Sub
+
+    ''' <summary>Checks the account (Validar_Conta) and writes it; an account typed with no base value takes its total.</summary>
+    Public Overrides Sub Gravar_Linha()
+        Validar_Conta()
+        If Linha.Valor_Base = 0 Then Linha.Valor_Base = Linha.Valor_Total
+        MyBase.Gravar_Linha()
+    End Sub
+
+    ''' <summary>
+    ''' Cancels the open account being edited with the reason typed (Motivo_Cancelamento). Raises
+    ''' Campo_Obrigatorio_Branco (field Motivo) without a reason and Campo_Incorreto for an account not open.
+    ''' </summary>
+    Public Sub Cancelar_Conta()
+        If Linha Is Nothing OrElse Linha.Ordem = 0 Then Throw New Campo_Incorreto("Conta", "Grave a conta antes de cancelá-la.")
+        If String.IsNullOrWhiteSpace(Linha.Motivo_Cancelamento) Then Throw New Campo_Obrigatorio_Branco("Motivo")
+        If Linha.Situacao <> Codigo(Situacao_Conta.Em_Aberto) Then Throw New Campo_Incorreto("Situação", "Só contas em aberto podem ser canceladas.")
+        Linha.Situacao = Codigo(Situacao_Conta.Cancelada)
+        Linha.Data_Cancelamento = Date.Today
+        MyBase.Gravar_Linha()
+    End Sub
+
+    ''' <summary>Puts a cancelled account back open. Raises Campo_Incorreto for an account that is not cancelled.</summary>
+    Public Sub Reativar_Conta()
+        If Linha Is Nothing OrElse Linha.Situacao <> Codigo(Situacao_Conta.Cancelada) Then
+            Throw New Campo_Incorreto("Situação", "Só contas canceladas podem ser reativadas.")
+        End If
+        Linha.Situacao = Codigo(Situacao_Conta.Em_Aberto)
+        Linha.Motivo_Cancelamento = Nothing
+        Linha.Data_Cancelamento = Nothing
+        MyBase.Gravar_Linha()
+    End Sub
+
+    ''' <summary>
+    ''' Repeats the forecast account being edited for the next month: a new forecast account like it, due a month
+    ''' later, which becomes the account edited. Raises Campo_Incorreto when the account is not a stored forecast.
+    ''' </summary>
+    Public Sub Gerar_Conta_Prevista()
+        If Linha Is Nothing OrElse Linha.Ordem = 0 OrElse Not Linha.Conta_Prevista Then
+            Throw New Campo_Incorreto("Conta_Prevista", "Só uma conta prevista gravada pode ser repetida.")
+        End If
+        Dim Original = Linha
+        Nova_Linha()
+        With Linha
+            .Conta_Prevista = True
+            .Descricao = Original.Descricao
+            .Tipo = Original.Tipo
+            .Valor_Base = Original.Valor_Base
+            .Valor_Total = Original.Valor_Total
+            .Ordem_Cli_For = Original.Ordem_Cli_For
+            .Ordem_Plano_Contas3 = Original.Ordem_Plano_Contas3
+            .Ordem_Centro_Custo = Original.Ordem_Centro_Custo
+            .Ordem_Conta_Bancaria = Original.Ordem_Conta_Bancaria
+            .Ordem_Filial = Original.Ordem_Filial
+            .Data_Vencimento = If(Original.Data_Vencimento, Date.Today).AddMonths(1)
+        End With
+        Linha = Linha
+        Gravar_Linha()
+    End Sub
+
+    ''' <summary>
+    ''' Where the account Ordem came from: the movement that made it (its financial order), or the account it was
+    ''' passed on from.
+    ''' </summary>
+    Public Function Verifica_Origem_Repasse(Ordem As Integer) As Task(Of KeyValuePair(Of Enum_Tela_Origem_Repasse, Integer))
+        Return Task.Run(
+            Function()
+                Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+                    Dim Conta = Contexto.Set(Of Financeiro_Contas)().Where(Function(C) C.Ordem = Ordem).FirstOrDefault()
+                    If Conta Is Nothing Then Return New KeyValuePair(Of Enum_Tela_Origem_Repasse, Integer)(Enum_Tela_Origem_Repasse.Financeiro, 0)
+                    If Conta.Ordem_Financeiro_Relacao <> 0 Then Return New KeyValuePair(Of Enum_Tela_Origem_Repasse, Integer)(Enum_Tela_Origem_Repasse.Financeiro, Conta.Ordem_Financeiro_Relacao)
+                    If Conta.Ordem_Pai <> 0 Then Return New KeyValuePair(Of Enum_Tela_Origem_Repasse, Integer)(Enum_Tela_Origem_Repasse.Movimento, Conta.Ordem_Pai)
+                    Return New KeyValuePair(Of Enum_Tela_Origem_Repasse, Integer)(Enum_Tela_Origem_Repasse.Financeiro, Conta.Ordem)
+                End Using
+            End Function)
+    End Function
+
+    ''' <summary>Takes the account chosen in the list into edition.</summary>
+    Public Sub Edita_Item_Lista(Item As IFinanceiro_Contas)
+        If Item Is Nothing Then Exit Sub
+        Acha1(Item.Ordem, Nothing, True)
+    End Sub
+
+End Class

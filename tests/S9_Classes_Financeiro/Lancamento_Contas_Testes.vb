@@ -1,0 +1,38 @@
+Imports S9_Ambiente.Enumerador.Financeiro
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports S9_Excecao.Excecoes.Validacao
+Imports Xunit
+
+Public Class Lancamento_Contas_Testes
+
+    <Fact>
+    Public Sub Conta_So_Passa_Com_Fornecedor_Plano_Valor_E_Vencimento_Desde_A_Emissao()
+        Dim Controlador As New Classe_Financeiro_Contas_Lancamento_v2(Pagar_Receber.Pagar, Tela_De_Origem.Contas_A_Pagar)
+        Controlador.Linha = New Financeiro_Contas With {.Data_Emissao = New Date(2026, 4, 10), .Data_Vencimento = New Date(2026, 4, 9), .Valor_Total = 80D}
+
+        Dim Falta = Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Controlador.Validar_Conta())
+        Assert.Equal("Fornecedor", Falta.Nome_Campo)
+
+        Controlador.Detalhe_Cli_For.Desabilita_Buscas = True
+        Controlador.Detalhe_Cli_For.Valor_Salvar = 5
+        Controlador.Detalhe_Plano_Contas3.Desabilita_Buscas = True
+        Controlador.Detalhe_Plano_Contas3.Valor_Salvar = 5
+        Assert.Equal("Vencimento", Assert.Throws(Of Campo_Incorreto)(Sub() Controlador.Validar_Conta()).Nome_Campo)
+
+        Controlador.Linha.Data_Vencimento = New Date(2026, 4, 10)
+        Controlador.Validar_Conta()
+    End Sub
+
+    <Fact>
+    Public Sub Cancelamento_Pede_Motivo_E_So_Serve_A_Conta_Em_Aberto()
+        Dim Controlador As New Classe_Financeiro_Contas_Lancamento_v2(Pagar_Receber.Receber, Tela_De_Origem.Contas_A_Receber)
+        Controlador.Linha = New Financeiro_Contas With {.Ordem = 3, .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Efetivada)}
+        Assert.Equal("Motivo", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Controlador.Cancelar_Conta()).Nome_Campo)
+
+        Controlador.Linha.Motivo_Cancelamento = "Lançada em duplicidade"
+        Assert.Throws(Of Campo_Incorreto)(Sub() Controlador.Cancelar_Conta())
+        Assert.Throws(Of Campo_Incorreto)(Sub() Controlador.Reativar_Conta())
+    End Sub
+
+End Class
