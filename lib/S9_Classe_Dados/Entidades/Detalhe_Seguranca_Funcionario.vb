@@ -99,4 +99,15 @@ Public Class Detalhe_Seguranca_Funcionario
         End Set
     End Property
 
+    ''' <summary>The optional right the panel may offer per employee (for the appointments: may change them).</summary>
+    Private _Opcional As Boolean
+    Public Property Opcional As Boolean
+        Get
+            Return _Opcional
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Opcional, value)
+        End Set
+    End Property
+
 End Class

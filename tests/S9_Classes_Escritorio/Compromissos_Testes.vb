@@ -1,0 +1,32 @@
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports Xunit
+
+Public Class Compromissos_Testes
+
+    <Fact>
+    Public Sub Compromisso_Exige_Assunto_E_Fim_Depois_Do_Inicio()
+        Dim Inicio = New Date(2026, 3, 10, 9, 0, 0)
+        Dim Sem_Assunto As New View_Compromissos With {.Hora_Inicial = Inicio, .Hora_Final = Inicio.AddHours(1)}
+        Assert.Equal("Assunto", Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco)(Sub() Classe_Compromissos.Validar(Sem_Assunto)).Nome_Campo)
+
+        Dim Invertido As New View_Compromissos With {.Assunto = "Visita", .Hora_Inicial = Inicio, .Hora_Final = Inicio}
+        Assert.Equal("Hora Final", Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Incorreto)(Sub() Classe_Compromissos.Validar(Invertido)).Nome_Campo)
+
+        Classe_Compromissos.Validar(New View_Compromissos With {.Assunto = "Visita", .Hora_Inicial = Inicio, .Hora_Final = Inicio.AddMinutes(30)})
+    End Sub
+
+    <Fact>
+    Public Sub Calendario_Move_A_Hora_Sem_Mudar_O_Dia_E_Conta_Compromissos_Por_Dia()
+        Dim Compromisso As New View_Compromissos With {.Hora_Inicial = New Date(2026, 3, 10, 9, 0, 0), .Hora_Final = New Date(2026, 3, 10, 10, 0, 0)}
+        Compromisso.Hora_Inicial_TimeSpan = New TimeSpan(14, 30, 0)
+        Assert.Equal(New Date(2026, 3, 10, 14, 30, 0), Compromisso.Hora_Inicial.Value)
+
+        Dim Dias = Classe_Compromissos.Contar_Por_Dia({New Date(2026, 3, 10, 9, 0, 0), New Date(2026, 3, 10, 15, 0, 0), New Date(2026, 3, 12, 8, 0, 0), Nothing})
+        Assert.Equal(2, Dias.Count)
+        Assert.Equal(New Date(2026, 3, 10), CDate(CObj(Dias(0)).Data))
+        Assert.Equal(2, CInt(CObj(Dias(0)).Soma))
+        Assert.Equal(1, CInt(CObj(Dias(1)).Soma))
+    End Sub
+
+End Class
