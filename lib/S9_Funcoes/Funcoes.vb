@@ -250,4 +250,28 @@ Public Module Funcoes
         End Sub
     End Class
 
+    ''' <summary>Pictures of what the screen shows.</summary>
+    Public Class Auxiliar_ScreenShot
+        ''' <summary>
+        ''' The element as drawn on screen, at the resolution given (dots per inch across and down, the screen's for a
+        ''' sharp picture), as a PNG image in a stream positioned at its start.
+        ''' </summary>
+        Public Shared Function Gera_Stream_ScreenShot(Elemento As FrameworkElement, Dpi_X As Double, Dpi_Y As Double) As IO.MemoryStream
+            Dim Largura = Math.Max(1, CInt(Math.Ceiling(Elemento.ActualWidth * Dpi_X / 96)))
+            Dim Altura = Math.Max(1, CInt(Math.Ceiling(Elemento.ActualHeight * Dpi_Y / 96)))
+            Dim Desenho As New DrawingVisual
+            Using Contexto = Desenho.RenderOpen()
+                Contexto.DrawRectangle(New VisualBrush(Elemento), Nothing, New Rect(0, 0, Elemento.ActualWidth, Elemento.ActualHeight))
+            End Using
+            Dim Imagem As New Imaging.RenderTargetBitmap(Largura, Altura, Dpi_X, Dpi_Y, PixelFormats.Pbgra32)
+            Imagem.Render(Desenho)
+            Dim Codificador As New Imaging.PngBitmapEncoder
+            Codificador.Frames.Add(Imaging.BitmapFrame.Create(Imagem))
+            Dim Fluxo As New IO.MemoryStream
+            Codificador.Save(Fluxo)
+            Fluxo.Position = 0
+            Return Fluxo
+        End Function
+    End Class
+
 End Module
