@@ -107,4 +107,22 @@ Public Class Movimento_Itens_Testes
         Assert.Throws(Of Campo_Incorreto)(Sub() Classe_Movimento.Totalizar(Mov, {Produto, Servico}))
     End Sub
 
+    <Fact>
+    Public Sub Serie_Repetida_No_Item_E_Recusada_E_As_Series_Ficam_Na_Linha_Do_Item()
+        Dim I = Item(2, 10)
+        With I.Controlador_Movimento_Item_Serie
+            .Nova_Linha()
+            .Linha.Serie = "ABC1"
+            .Gravar_Linha()
+            .Nova_Linha()
+            .Linha.Serie = "abc1"
+            Assert.Throws(Of Campo_Incorreto)(Sub() .Gravar_Linha())
+            .Linha.Serie = "ABC2"
+            .Gravar_Linha()
+        End With
+        Assert.Equal({"ABC1", "ABC2"}, I.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Serie.Select(Function(S) S.Serie))
+        I.Controlador_Movimento_Item_Serie.Apagar_Lista()
+        Assert.Empty(I.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Serie)
+    End Sub
+
 End Class

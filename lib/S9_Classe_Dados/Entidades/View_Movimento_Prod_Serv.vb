@@ -1,3 +1,4 @@
+Imports System.Collections.ObjectModel
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
@@ -433,6 +434,28 @@ Public Class View_Movimento_Prod_Serv
         End Get
         Set(value As String)
             SetProperty(_Nome_CFOP_Serv_NF, value)
+        End Set
+    End Property
+
+    ''' <summary>The serial numbers the item moves.</summary>
+    Private _NView_Movimento_Prod_Serv_Serie As ICollection(Of View_Movimento_Prod_Serv_Serie) = New ObservableCollection(Of View_Movimento_Prod_Serv_Serie)
+    Public Property NView_Movimento_Prod_Serv_Serie As ICollection(Of View_Movimento_Prod_Serv_Serie)
+        Get
+            Return _NView_Movimento_Prod_Serv_Serie
+        End Get
+        Set(value As ICollection(Of View_Movimento_Prod_Serv_Serie))
+            SetProperty(_NView_Movimento_Prod_Serv_Serie, value)
+        End Set
+    End Property
+
+    ''' <summary>The lots the item moves.</summary>
+    Private _NView_Movimento_Prod_Serv_Lote As ICollection(Of View_Movimento_Prod_Serv_Lote) = New ObservableCollection(Of View_Movimento_Prod_Serv_Lote)
+    Public Property NView_Movimento_Prod_Serv_Lote As ICollection(Of View_Movimento_Prod_Serv_Lote)
+        Get
+            Return _NView_Movimento_Prod_Serv_Lote
+        End Get
+        Set(value As ICollection(Of View_Movimento_Prod_Serv_Lote))
+            SetProperty(_NView_Movimento_Prod_Serv_Lote, value)
         End Set
     End Property
 

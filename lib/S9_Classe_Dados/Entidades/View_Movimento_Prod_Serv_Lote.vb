@@ -86,4 +86,54 @@ Public Class View_Movimento_Prod_Serv_Lote
         End Set
     End Property
 
+    Private _Ordem_Movimento_Prod_Serv As Integer
+    Public Property Ordem_Movimento_Prod_Serv As Integer
+        Get
+            Return _Ordem_Movimento_Prod_Serv
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Movimento_Prod_Serv, value)
+        End Set
+    End Property
+
+    Private _Lote As String
+    Public Property Lote As String
+        Get
+            Return _Lote
+        End Get
+        Set(value As String)
+            SetProperty(_Lote, value)
+        End Set
+    End Property
+
+    Private _Ordem_Prod_Serv As Integer
+    Public Property Ordem_Prod_Serv As Integer
+        Get
+            Return _Ordem_Prod_Serv
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Prod_Serv, value)
+        End Set
+    End Property
+
+    Private _Ordem_Prod_Serv_Lote As Integer
+    Public Property Ordem_Prod_Serv_Lote As Integer
+        Get
+            Return _Ordem_Prod_Serv_Lote
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Prod_Serv_Lote, value)
+        End Set
+    End Property
+
+    Private _Quantidade_Disponivel As Decimal
+    Public Property Quantidade_Disponivel As Decimal
+        Get
+            Return _Quantidade_Disponivel
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Quantidade_Disponivel, value)
+        End Set
+    End Property
+
 End Class

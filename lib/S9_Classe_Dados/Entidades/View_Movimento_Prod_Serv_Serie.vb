@@ -66,4 +66,54 @@ Public Class View_Movimento_Prod_Serv_Serie
         End Set
     End Property
 
+    Private _Ordem_Movimento_Prod_Serv As Integer
+    Public Property Ordem_Movimento_Prod_Serv As Integer
+        Get
+            Return _Ordem_Movimento_Prod_Serv
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Movimento_Prod_Serv, value)
+        End Set
+    End Property
+
+    Private _Serie As String
+    Public Property Serie As String
+        Get
+            Return _Serie
+        End Get
+        Set(value As String)
+            SetProperty(_Serie, value)
+        End Set
+    End Property
+
+    Private _Ordem_Prod_Serv As Integer
+    Public Property Ordem_Prod_Serv As Integer
+        Get
+            Return _Ordem_Prod_Serv
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Prod_Serv, value)
+        End Set
+    End Property
+
+    Private _Ordem_Prod_Serv_Serie As Integer
+    Public Property Ordem_Prod_Serv_Serie As Integer
+        Get
+            Return _Ordem_Prod_Serv_Serie
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Prod_Serv_Serie, value)
+        End Set
+    End Property
+
+    Private _Ordem_Funcionario_Alteracao As Integer
+    Public Property Ordem_Funcionario_Alteracao As Integer
+        Get
+            Return _Ordem_Funcionario_Alteracao
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Funcionario_Alteracao, value)
+        End Set
+    End Property
+
 End Class

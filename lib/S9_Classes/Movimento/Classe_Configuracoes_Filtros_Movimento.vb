@@ -18,6 +18,22 @@ Public Class Classe_Configuracoes_Filtros_Movimento
     Public ReadOnly Property Detalhe_Tecnico As New Detalhes_Sub_Tabela(Of Funcionarios)(S9DbContext.Conexao, "Codigo", "Apelido", "Ordem")
     Public ReadOnly Property Detalhe_Filial As New Detalhes_Sub_Tabela(Of Filiais)(S9DbContext.Conexao, "Codigo", "Nome", "Ordem")
 
+    ''' <summary>The exit operation kinds (Operacoes.Tipo) each Tipo_Operacao_ filter stands for.</summary>
+    Private Shared ReadOnly Tipos_Operacao_Saida As New Dictionary(Of String, Enumerador.Operacao_Saida) From {
+        {"Venda", Enumerador.Operacao_Saida.Venda},
+        {"Pre_Venda", Enumerador.Operacao_Saida.Pre_Venda},
+        {"DAV", Enumerador.Operacao_Saida.Dav},
+        {"DAV_OS", Enumerador.Operacao_Saida.DAV_OS},
+        {"Transferencia", Enumerador.Operacao_Saida.Transferencia},
+        {"Orcamento_Venda", Enumerador.Operacao_Saida.Orçamento_Venda},
+        {"Venda_Entrega_Futura", Enumerador.Operacao_Saida.Entrega_Futura},
+        {"Pedido_Venda", Enumerador.Operacao_Saida.Pedido_Venda},
+        {"Reserva_Mercadorias", Enumerador.Operacao_Saida.Reserva},
+        {"Consignacao", Enumerador.Operacao_Saida.Consignado},
+        {"Devolucao_Produtos_Consignados", Enumerador.Operacao_Saida.Devolucao_Consignado},
+        {"Venda_Produtos_Consignados", Enumerador.Operacao_Saida.Venda_Consignado},
+        {"Devolucao_Fornecedor", Enumerador.Operacao_Saida.Saida_DEVCMP}}
+
     Public Sub New(Nome_Tela As String)
         MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID, Ordem_De(Ambiente.Filial_Atual.Instancia), Ordem_De(Ambiente.Usuario_Atual.Instancia), Nome_Tela, "", True)
         Carregar_Detalhes()
@@ -83,7 +99,10 @@ Public Class Classe_Configuracoes_Filtros_Movimento
         Desconsiderar_Saidas_Desefetivadas = False
         Somente_NFe_NFCe_Cupom_Fiscal = False : Somente_Nota_Ao_Consumidor = False
         Tipo_Normal = True : Tipo_Grade = True : Tipo_Lote = True : Tipo_Serie = True : Tipo_Edicao = True : Tipo_Servico = True
-        Tipo_Operacao_Pedido_Compra = False : Tipo_Operacao_Venda_Entrega_Futura = False
+        Tipo_Operacao_Pedido_Compra = False
+        For Each Tipo In Tipos_Operacao_Saida.Keys.Concat({"Ajuste_Estoque", "Gratis", "Entrega_VEF", "Outros"})
+            CallByName(Me, "Tipo_Operacao_" & Tipo, CallType.Set, True)
+        Next
         Detalhe_1 = "" : Detalhe_2 = "" : Detalhe_3 = "" : Detalhe_4 = "" : Detalhe_5 = "" : Detalhe_6 = "" : Detalhe_7 = "" : Detalhe_8 = ""
     End Sub
 
@@ -121,6 +140,19 @@ Public Class Classe_Configuracoes_Filtros_Movimento
         If Desconsiderar_Saidas_Desefetivadas Then Consulta = Consulta.Where(Function(M) Not M.Desefetivado)
         Dim Desconsiderar = Ordem_Movimento_Desconsiderar
         If Desconsiderar <> 0 Then Consulta = Consulta.Where(Function(M) M.Ordem_Movimento <> Desconsiderar)
+        Dim Excluidos As New List(Of String)
+        Dim Incluidos As New List(Of String)
+        For Each Tipo In Tipos_Operacao_Saida
+            Dim Codigo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Tipo.Value))
+            If CBool(CallByName(Me, "Tipo_Operacao_" & Tipo.Key, CallType.Get)) Then Incluidos.Add(Codigo) Else Excluidos.Add(Codigo)
+        Next
+        ' Stock adjustments, free goods and VEF deliveries have no kind of their own among the exit
+        ' operations: leaving any of them out keeps only the kinds chosen above.
+        If Not (Tipo_Operacao_Outros AndAlso Tipo_Operacao_Ajuste_Estoque AndAlso Tipo_Operacao_Gratis AndAlso Tipo_Operacao_Entrega_VEF) Then
+            Consulta = Consulta.Where(Function(M) Incluidos.Contains(M.Tipo))
+        ElseIf Excluidos.Count > 0 Then
+            Consulta = Consulta.Where(Function(M) Not Excluidos.Contains(M.Tipo))
+        End If
         Return Consulta
     End Function
 
@@ -324,7 +356,7 @@ Public Class Classe_Configuracoes_Filtros_Movimento
 
     Public Property Tipo_Operacao_Venda_Entrega_Futura As Boolean
         Get
-            Return Ler(False)
+            Return Ler(True)
         End Get
         Set(value As Boolean)
             Gravar(value)
@@ -433,6 +465,150 @@ Public Class Classe_Configuracoes_Filtros_Movimento
             Return Ler("")
         End Get
         Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Tipo_Operacao_Venda As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Tipo_Operacao_Pre_Venda As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Tipo_Operacao_DAV As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Tipo_Operacao_DAV_OS As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Tipo_Operacao_Transferencia As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Tipo_Operacao_Orcamento_Venda As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Tipo_Operacao_Pedido_Venda As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Tipo_Operacao_Reserva_Mercadorias As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Tipo_Operacao_Consignacao As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Tipo_Operacao_Devolucao_Produtos_Consignados As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Tipo_Operacao_Venda_Produtos_Consignados As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Tipo_Operacao_Devolucao_Fornecedor As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Tipo_Operacao_Ajuste_Estoque As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Tipo_Operacao_Gratis As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Tipo_Operacao_Entrega_VEF As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property Tipo_Operacao_Outros As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
             Gravar(value)
         End Set
     End Property

@@ -20,6 +20,7 @@ Public MustInherit Class Classe_Movimento
     Private _Permissoes_Movimento As Classe_Movimento_Saidas_Permissoes_Func
     Private _Controlador_Filtros As Classe_Configuracoes_Filtros_Movimento
     Private _Controlador_Movimento_NFe As Classe_Movimento_NFe
+    Private _Controlador_Movimento_Entrega As Classe_Movimento_Entrega
     Private _Controlador_Formas_Recebimento_Pagamento As Classe_Formas_Recebimento_Pagamento_v2
     Private _Texto_Pesquisa As String = ""
     Private _Controlador_Cli_For As Classe_Cli_For_Movimento
@@ -197,6 +198,14 @@ Public MustInherit Class Classe_Movimento
                     If(Linha Is Nothing, 0, Linha.Ordem_Cli_For), If(Linha Is Nothing, 0, Linha.Ordem_Filial))
             End If
             Return _Controlador_Formas_Recebimento_Pagamento
+        End Get
+    End Property
+
+    ''' <summary>The delivery of the movement.</summary>
+    Public ReadOnly Property Controlador_Movimento_Entrega As Classe_Movimento_Entrega
+        Get
+            If _Controlador_Movimento_Entrega Is Nothing Then _Controlador_Movimento_Entrega = New Classe_Movimento_Entrega(Me)
+            Return _Controlador_Movimento_Entrega
         End Get
     End Property
 

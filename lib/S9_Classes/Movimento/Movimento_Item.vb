@@ -25,6 +25,8 @@ Public Class Movimento_Item
     Private _Detalhe_Tecnico1 As Detalhes_Sub_Tabela(Of Funcionarios)
     Private _Detalhe_Tecnico2 As Detalhes_Sub_Tabela(Of Funcionarios)
     Private _Controlador_Prod_Serv As Classe_ProdServ
+    Private _Controlador_Movimento_Item_Serie As Classe_Movimento_Item_Serie
+    Private _Controlador_Movimento_Item_Lote As Classe_Movimento_Item_Lote
     Private _Detalhe_CFOP_Prod_NF As Detalhes_Sub_Tabela(Of CFOP)
     Private _Detalhe_CFOP_Serv_NF As Detalhes_Sub_Tabela(Of CFOP)
 
@@ -265,6 +267,22 @@ Public Class Movimento_Item
         Envia_Propriedade_Alterada("Linha_Banco_Dados")
         Return True
     End Function
+
+    ''' <summary>The serial numbers the item moves.</summary>
+    Public ReadOnly Property Controlador_Movimento_Item_Serie As Classe_Movimento_Item_Serie
+        Get
+            If _Controlador_Movimento_Item_Serie Is Nothing Then _Controlador_Movimento_Item_Serie = New Classe_Movimento_Item_Serie(Me)
+            Return _Controlador_Movimento_Item_Serie
+        End Get
+    End Property
+
+    ''' <summary>The lots the item moves.</summary>
+    Public ReadOnly Property Controlador_Movimento_Item_Lote As Classe_Movimento_Item_Lote
+        Get
+            If _Controlador_Movimento_Item_Lote Is Nothing Then _Controlador_Movimento_Item_Lote = New Classe_Movimento_Item_Lote(Me)
+            Return _Controlador_Movimento_Item_Lote
+        End Get
+    End Property
 
     ''' <summary>The item's CFOP on notes, for a product (Linha_Banco_Dados.Ordem_CFOP_Prod_NF).</summary>
     Public ReadOnly Property Detalhe_CFOP_Prod_NF As Detalhes_Sub_Tabela(Of CFOP)

@@ -1,0 +1,130 @@
+Imports S9_Ambiente
+Imports S9_Classe_Dados
+Imports S9_Utilitarios_Dados
+
+''' <summary>
+''' The delivery of a movement (table Movimento_Entrega): the address, taken from the customer's main
+''' or delivery address (Atualiza_Endereco), the carrier, the transport chosen and its freight,
+''' which Gravar_Dados_Movimento puts in the movement.
+''' </summary>
+Public Class Classe_Movimento_Entrega
+    Inherits S9Classe_Dados(Of Movimento_Entrega)
+
+    Private ReadOnly _Controlador_Movimento As Classe_Movimento
+    Private _Detalhe_Transportadora As Detalhes_Sub_Tabela(Of Cli_For)
+    Private _Transporte_Selecionado As Object
+
+    Public Event Pesquisas_Concluidas()
+
+    Public Sub New(Controlador_Movimento As Classe_Movimento)
+        MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+        _Controlador_Movimento = Controlador_Movimento
+    End Sub
+
+    Public ReadOnly Property Controlador_Movimento As Classe_Movimento
+        Get
+            Return _Controlador_Movimento
+        End Get
+    End Property
+
+    ''' <summary>The carrier of the delivery (Linha.Ordem_Transportadora).</summary>
+    Public ReadOnly Property Detalhe_Transportadora As Detalhes_Sub_Tabela(Of Cli_For)
+        Get
+            If _Detalhe_Transportadora Is Nothing Then
+                _Detalhe_Transportadora = New Detalhes_Sub_Tabela(Of Cli_For)(S9DbContext.Conexao, "Codigo", "Nome", "Ordem")
+                AddHandler _Detalhe_Transportadora.Valor_SalvarChanged,
+                    Sub() If Linha IsNot Nothing Then Linha.Ordem_Transportadora = CInt(If(_Detalhe_Transportadora.Valor_Salvar, 0))
+            End If
+            Return _Detalhe_Transportadora
+        End Get
+    End Property
+
+    ''' <summary>The transport chosen in the screen's list.</summary>
+    Public Property Transporte_Selecionado As Object
+        Get
+            Return _Transporte_Selecionado
+        End Get
+        Set(value As Object)
+            _Transporte_Selecionado = value
+            Envia_Propriedade_Alterada("Transporte_Selecionado")
+        End Set
+    End Property
+
+    Public Property Transporte_Selecionado_Ordem As Integer
+        Get
+            Return If(Linha Is Nothing, 0, Linha.Ordem_Transporte)
+        End Get
+        Set(value As Integer)
+            If Linha IsNot Nothing Then Linha.Ordem_Transporte = value
+        End Set
+    End Property
+
+    ''' <summary>The freight of the transport chosen.</summary>
+    Public Property Valor_Frete_Selecionado As Decimal
+        Get
+            Return If(Linha Is Nothing, 0D, Linha.Valor_Frete)
+        End Get
+        Set(value As Decimal)
+            If Linha Is Nothing Then Exit Property
+            Linha.Valor_Frete = value
+            Envia_Propriedade_Alterada("Valor_Frete_Selecionado")
+        End Set
+    End Property
+
+    ''' <summary>Whether the movement is to be delivered (an address was chosen).</summary>
+    Public Function Possui_Entrega() As Boolean
+        Return Linha IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(Linha.Tipo_Endereco)
+    End Function
+
+    ''' <summary>Reads the delivery of the movement, a new one when it has none (Pesquisas_Concluidas tells the screen).</summary>
+    Public Overloads Sub Pesquisar(Ordem_Movimento As Integer)
+        If Not Acha1(Function(E) E.Ordem_Movimento = Ordem_Movimento, Nothing, True) Then
+            Nova_Linha()
+            Linha.Ordem_Movimento = Ordem_Movimento
+        End If
+        Detalhe_Transportadora.Valor_Salvar = If(Linha.Ordem_Transportadora = 0, Nothing, CObj(Linha.Ordem_Transportadora))
+        RaiseEvent Pesquisas_Concluidas()
+    End Sub
+
+    ''' <summary>Copies the customer's main or delivery address (Linha.Tipo_Endereco) into the delivery.</summary>
+    Public Sub Atualiza_Endereco()
+        If Linha Is Nothing Then Nova_Linha()
+        Dim Cliente = _Controlador_Movimento.Controlador_Cli_For.Linha
+        If Cliente Is Nothing Then Exit Sub
+        If Linha.Tipo_Endereco = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Endereco_Entrega.Entrega)) Then
+            Linha.Endereco = Cliente.Endereco_Entr : Linha.Numero = "" : Linha.Complemento = ""
+            Linha.Bairro = Cliente.Bairro_Entr : Linha.CEP = Cliente.CEP_Entr
+            Linha.Cidade = Cliente.Cidade_Entr : Linha.Estado = Cliente.Estado_Entr
+        ElseIf Linha.Tipo_Endereco = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Endereco_Entrega.Principal)) Then
+            Linha.Endereco = Cliente.Endereco : Linha.Numero = Cliente.Numero : Linha.Complemento = Cliente.Complemento
+            Linha.Bairro = Cliente.Bairro : Linha.CEP = Cliente.CEP
+            Linha.Cidade = Cliente.Cidade : Linha.Estado = Cliente.Estado
+        End If
+        Envia_Propriedade_Alterada("Linha")
+    End Sub
+
+    ''' <summary>Drops the transport and freight chosen.</summary>
+    Public Sub Limpa_Frete()
+        If Linha IsNot Nothing Then
+            Linha.Ordem_Frete = 0
+            Linha.Ordem_Transporte = 0
+            Linha.Valor_Frete = 0
+        End If
+        Transporte_Selecionado = Nothing
+        Envia_Propriedade_Alterada("Valor_Frete_Selecionado")
+    End Sub
+
+    ''' <summary>Puts the delivery's freight in the movement.</summary>
+    Public Sub Gravar_Dados_Movimento()
+        If _Controlador_Movimento.Linha Is Nothing OrElse Linha Is Nothing Then Exit Sub
+        _Controlador_Movimento.Linha.Frete_Valor_Somado = Linha.Valor_Frete
+    End Sub
+
+    ''' <summary>Writes the delivery tied to the movement.</summary>
+    Public Overrides Sub Gravar_Linha()
+        If Linha Is Nothing OrElse _Controlador_Movimento.Linha Is Nothing Then Exit Sub
+        Linha.Ordem_Movimento = _Controlador_Movimento.Linha.Ordem
+        MyBase.Gravar_Linha()
+    End Sub
+
+End Class
