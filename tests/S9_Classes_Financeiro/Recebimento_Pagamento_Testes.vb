@@ -81,4 +81,22 @@ Public Class Recebimento_Pagamento_Testes
         Assert.Equal(100D, Controlador.Linha.Valor_Total)
     End Sub
 
+    <Fact>
+    Public Sub Juros_Digitado_E_Rateado_Pelo_Valor_E_O_Pago_Quita_Pela_Ordem_De_Vencimento()
+        Dim Vence_Depois = Conta(50D, Date.Today.AddDays(5))
+        Dim Vencida = Conta(100D, Date.Today.AddDays(-10))
+        Dim Controlador = Recebimento(Vence_Depois, Vencida)
+        Controlador.Juros = 3D
+        Controlador.Permite_Rateio_Juros = True
+        Controlador.Linha.Dinheiro_Valor = 120D
+
+        Controlador.Ratear_Valores()
+
+        Assert.Equal(2D, Vencida.Valor_Juros)
+        Assert.Equal(1D, Vence_Depois.Valor_Juros)
+        Assert.Equal(102D, Vencida.Valor_Recebido)
+        Assert.Equal(18D, Vence_Depois.Valor_Recebido)
+        Assert.Equal(33D, Vence_Depois.Valor_Restante)
+    End Sub
+
 End Class

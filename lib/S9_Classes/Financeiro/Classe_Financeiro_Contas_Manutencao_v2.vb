@@ -3,8 +3,8 @@ Imports S9_Ambiente.Enumerador.Financeiro
 Imports S9_Classe_Dados
 
 ''' <summary>
-''' The accounts of the payables/receivables maintenance: the accounts controller with the receipt of the accounts
-''' settled.
+''' The accounts of the payables/receivables maintenance: the accounts controller that settles the accounts chosen
+''' (Receber) and makes the receipt of the accounts settled.
 ''' </summary>
 Public Class Classe_Financeiro_Contas_Manutencao_v2
     Inherits Classe_Financeiro_Contas_v2
@@ -12,6 +12,16 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
     Public Sub New(Tipo_RecPag As Pagar_Receber, Tela_Origem As Tela_De_Origem)
         MyBase.New(Tipo_RecPag, Tela_Origem)
     End Sub
+
+    ''' <summary>The simulation of discounting the titles chosen at a bank.</summary>
+    Public ReadOnly Property Simulador As New Classe_Financeiro_Simulador_Desconto
+    ''' <summary>The date the accounts are settled (or discounted) on.</summary>
+    Public Property Data_Quitacao As Date? = Date.Today
+    ''' <summary>The bank's charges of a discount or custody, in money and in percent of the titles.</summary>
+    Public Property Valor_Taxa_Reais As Decimal
+    Public Property Valor_Taxa_Porcentagem As Decimal
+    ''' <summary>The description of the entries the operation posts.</summary>
+    Public Property Descricao_Historico As String
 
     ''' <summary>Reads the account Ordem (in a fresh context with Novo_Contexto).</summary>
     Public Overloads Function Acha1(Ordem As Integer, Novo_Contexto As Boolean) As Boolean
@@ -34,6 +44,80 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
         End If
         Recibo.Gerar(Contas, Incluir_Saldo_Futuro)
         Return Recibo
+    End Function
+
+    ''' <summary>
+    ''' Settles the accounts chosen (clientes_Select, IFinanceiro_Contas) with Formas_Recebimento_Pagamento: checks
+    ''' it (Confirmar_Recebimento), shares it among them (Ratear_Valores) and writes, in one save, each account's
+    ''' interest, fine, discount and what was paid of it (settled when paid in full; when paid in part, settled for
+    ''' that part with a new open account of the rest, related to it), the settlement with its cheques, card slips
+    ''' and installments, and the new open accounts those make. Abrir_Modal_Senha is the screen's concern (the
+    ''' password is asked before calling). True when something was settled.
+    ''' </summary>
+    Public Function Receber(clientes_Select As IEnumerable, Optional Abrir_Modal_Senha As Boolean = False) As Task(Of Boolean)
+        Dim Formas = Formas_Recebimento_Pagamento
+        If Formas.Lista_Informacoes_Contas.Count = 0 Then Formas.Insere_Conta_Forma_Pagamento(clientes_Select)
+        Formas.Confirmar_Recebimento(True)
+        Formas.Ratear_Valores()
+        Return Task.Run(Function() Gravar_Recebimento(Formas))
+    End Function
+
+    Private Function Gravar_Recebimento(Formas As Classe_Formas_Recebimento_Pagamento_v2) As Boolean
+        Dim Aberto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
+        Dim Efetivada = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Efetivada)
+        Dim Data = If(Formas.Data_Recebimento_Pagamento, Date.Today)
+        Dim Recebeu = False
+
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Contas = Contexto.Set(Of Financeiro_Contas)()
+            Dim Primeira As Financeiro_Contas = Nothing
+            For Each Info In Formas.Lista_Informacoes_Contas.Where(Function(I) I.Ordem_Conta <> 0 AndAlso I.Valor_Recebido > 0)
+                Dim Ordem_Conta = Info.Ordem_Conta
+                Dim Conta = Contas.Where(Function(C) C.Ordem = Ordem_Conta).FirstOrDefault()
+                If Conta Is Nothing Then Continue For
+                If Primeira Is Nothing Then Primeira = Conta
+                Conta.Valor_Juros = Info.Valor_Juros
+                Conta.Valor_Multa = Info.Valor_Multa
+                Conta.Valor_Desconto = Info.Valor_Desconto
+                Conta.Valor_Total_Cobrado = Info.Valor_Recebido
+                Conta.Valor_Pago += Info.Valor_Recebido
+                Conta.Data_Pagamento = Data
+                Conta.Ordem_Caixa = Formas.Linha.Ordem_Caixa
+                Conta.Situacao = Efetivada
+                If Info.Valor_Restante > 0 Then
+                    Contas.Add(New Financeiro_Contas With {
+                        .Pagar_Receber = Conta.Pagar_Receber, .Tipo = Conta.Tipo, .Tipo_Conta = Conta.Tipo_Conta, .Descricao = Conta.Descricao,
+                        .Ordem_Cli_For = Conta.Ordem_Cli_For, .Ordem_Filial = Conta.Ordem_Filial, .Ordem_Plano_Contas3 = Conta.Ordem_Plano_Contas3,
+                        .Ordem_Centro_Custo = Conta.Ordem_Centro_Custo, .Ordem_Pai = Conta.Ordem_Pai, .Ordem_Financeiro_Relacao = Conta.Ordem,
+                        .Data_Emissao = Data, .Data_Vencimento = If(Conta.Data_Vencimento, Data), .Valor_Base = Info.Valor_Restante,
+                        .Valor_Total = Info.Valor_Restante, .Situacao = Aberto, .Tela_Origem = Tela_Origem.ToString()})
+                End If
+                Recebeu = True
+            Next
+            If Not Recebeu Then Return False
+
+            Dim Registro = Formas.Linha
+            Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Add(Registro)
+            Contexto.SaveChanges()
+
+            Dim Formas_Contas = Formas.Controlador_Cheques.Lista_Formas_Contas.Concat(Formas.Controlador_Cartoes.Lista_Formas_Contas).
+                                Concat(Formas.Controlador_Parcelamento.Lista_Formas_Contas).ToList()
+            For Each Forma In Formas_Contas
+                Forma.Ordem_Formas_Recebimento_Pagamento = Registro.Ordem
+                If Forma.Ordem_Cli_For = 0 Then Forma.Ordem_Cli_For = Registro.Ordem_Cli_For
+                Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)().Add(Forma)
+                Contas.Add(New Financeiro_Contas With {
+                    .Pagar_Receber = Primeira.Pagar_Receber, .Tipo = Forma.Tipo, .Descricao = Primeira.Descricao, .Ordem_Cli_For = Forma.Ordem_Cli_For,
+                    .Ordem_Filial = Primeira.Ordem_Filial, .Ordem_Plano_Contas3 = Primeira.Ordem_Plano_Contas3, .Ordem_Financeiro_Relacao = Primeira.Ordem,
+                    .Ordem_Caixa = Registro.Ordem_Caixa, .Data_Emissao = Data, .Data_Vencimento = Forma.Data_Vencimento,
+                    .Valor_Base = Forma.Valor, .Valor_Total = Forma.Valor, .Valor_Taxa = Forma.Valor_Taxa, .Situacao = Aberto,
+                    .Cheque_Numero = Forma.Cheque_Numero, .Cheque_Chave_Unica = Forma.Cheque_Chave_Unica, .Ordem_Banco = Forma.Ordem_Banco,
+                    .Cartao_Numero = Forma.Cartao_Numero, .Ordem_Administradora_Cartao = Forma.Ordem_Administradora_Cartao,
+                    .Ordem_Conta_Bancaria = Forma.Ordem_Conta_Bancaria, .Conta_Prevista = Forma.Conta_Prevista, .Tela_Origem = Tela_Origem.ToString()})
+            Next
+            Contexto.SaveChanges()
+        End Using
+        Return True
     End Function
 
 End Class

@@ -391,6 +391,71 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     End Sub
 #End Region
 
+#Region "Rateio"
+    ''' <summary>
+    ''' Shares Total among the accounts in proportion to Pesos, to the cent; the cents left over go to the last
+    ''' account with a weight.
+    ''' </summary>
+    Private Shared Function Proporcional(Total As Decimal, Pesos As IList(Of Decimal)) As Decimal()
+        Dim Partes(Pesos.Count - 1) As Decimal
+        Dim Soma = Pesos.Sum()
+        If Total = 0 OrElse Soma = 0 Then Return Partes
+        Dim Distribuido As Decimal = 0
+        Dim Ultimo = -1
+        For I = 0 To Pesos.Count - 1
+            If Pesos(I) = 0 Then Continue For
+            Partes(I) = Math.Round(Total * Pesos(I) / Soma, 2, MidpointRounding.AwayFromZero)
+            Distribuido += Partes(I)
+            Ultimo = I
+        Next
+        Partes(Ultimo) += Total - Distribuido
+        Return Partes
+    End Function
+
+    ''' <summary>
+    ''' Shares the settlement among its accounts (Lista_Informacoes_Contas): the interest, fine and discount each
+    ''' account's own calculation gave while they are the calculated ones, else (typed by hand, or Permite_Rateio_*)
+    ''' in proportion to the accounts' values, and so the adjustment; then what was paid (up to the total) settles
+    ''' the accounts by due date, each in full while it lasts, into Valor_Recebido.
+    ''' </summary>
+    Public Sub Ratear_Valores()
+        Dim Contas = If(_Lista_Informacoes_Contas, New ObservableCollection(Of Informacoes_Contas_Recebimento_Pagamento)).ToList()
+        If Contas.Count = 0 Then Exit Sub
+        Dim Pesos As IList(Of Decimal) = Contas.Select(Function(C) C.Valor_Conta - C.Valor_Retencao).ToList()
+
+        Dim Juros_Proprios As Decimal() = Nothing, Multas_Proprias As Decimal() = Nothing, Descontos_Proprios As Decimal() = Nothing
+        If Not Permite_Rateio_Juros AndAlso _Juros = _Juros_Calculado OrElse
+           Not Permite_Rateio_Multa AndAlso _Multa = _Multa_Calculado OrElse
+           Not Permite_Rateio_Desconto AndAlso _Desconto = _Desconto_Calculado Then
+            Dim Carencia = CInt(Parametro_Filial("Financeiro_Carencia"))
+            Juros_Proprios = New Decimal(Contas.Count - 1) {}
+            Multas_Proprias = New Decimal(Contas.Count - 1) {}
+            Descontos_Proprios = New Decimal(Contas.Count - 1) {}
+            For I = 0 To Contas.Count - 1
+                Calcular_Valores_Juros_Multa_Desconto_Novo(Pesos(I), Contas(I).Data_Vencimento, _Data_Recebimento_Pagamento, Descontos_Proprios(I), Juros_Proprios(I), Multas_Proprias(I),
+                                                           Carencia, Parametro_Filial("Financeiro_Multa"), Parametro_Filial("Financeiro_Juros"), 0D, 0, True, True, True)
+            Next
+        End If
+        Dim Juros_Contas = If(Not Permite_Rateio_Juros AndAlso _Juros = _Juros_Calculado AndAlso _Juros_Calculado = Juros_Proprios.Sum(), Juros_Proprios, Proporcional(_Juros, Pesos))
+        Dim Multas_Contas = If(Not Permite_Rateio_Multa AndAlso _Multa = _Multa_Calculado AndAlso Multas_Proprias IsNot Nothing AndAlso _Multa_Calculado = Multas_Proprias.Sum(), Multas_Proprias, Proporcional(_Multa, Pesos))
+        Dim Descontos_Contas = If(Not Permite_Rateio_Desconto AndAlso _Desconto = _Desconto_Calculado AndAlso Descontos_Proprios IsNot Nothing AndAlso _Desconto_Calculado = Descontos_Proprios.Sum(), Descontos_Proprios, Proporcional(_Desconto, Pesos))
+        Dim Ajustes_Contas = Proporcional(_Ajuste, Pesos)
+
+        For I = 0 To Contas.Count - 1
+            Contas(I).Valor_Juros = Juros_Contas(I)
+            Contas(I).Valor_Multa = Multas_Contas(I)
+            Contas(I).Valor_Desconto = Descontos_Contas(I)
+            Contas(I).Valor_Ajuste = Ajustes_Contas(I)
+        Next
+
+        Dim Disponivel = Math.Min(Valor_Pago_Recebido_Calculado, Total_Geral)
+        For Each Conta In Contas.OrderBy(Function(C) If(C.Data_Vencimento, Date.MaxValue))
+            Conta.Valor_Recebido = Math.Max(Math.Min(Conta.Valor_Devido, Disponivel), 0D)
+            Disponivel -= Conta.Valor_Recebido
+        Next
+    End Sub
+#End Region
+
 #Region "Confirmação"
     ''' <summary>
     ''' Checks the settlement and closes its figures in Linha. With Validar: a register is needed for cash, the

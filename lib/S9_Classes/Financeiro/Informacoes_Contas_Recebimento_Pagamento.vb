@@ -2,7 +2,8 @@ Imports JaltaRio_Classe_Dados
 
 ''' <summary>
 ''' An account being settled on the receipt/payment screen: its value, the taxes withheld from it (not received),
-''' its due date, its customer/supplier and, when it is a stored account, its Ordem.
+''' its due date, its customer/supplier and, when it is a stored account, its Ordem. Ratear_Valores of the
+''' settlement fills its share of the interest, fine, discount and adjustment and what was paid of it.
 ''' </summary>
 Public Class Informacoes_Contas_Recebimento_Pagamento
     Inherits BindableBase
@@ -12,5 +13,25 @@ Public Class Informacoes_Contas_Recebimento_Pagamento
     Public Property Valor_Conta As Decimal
     Public Property Valor_Retencao As Decimal
     Public Property Data_Vencimento As Date?
+    Public Property Valor_Juros As Decimal
+    Public Property Valor_Multa As Decimal
+    Public Property Valor_Desconto As Decimal
+    Public Property Valor_Ajuste As Decimal
+    ''' <summary>What was paid of this account.</summary>
+    Public Property Valor_Recebido As Decimal
+
+    ''' <summary>What the account comes to: its value less the withheld taxes, with its share of the charges.</summary>
+    Public ReadOnly Property Valor_Devido As Decimal
+        Get
+            Return Valor_Conta - Valor_Retencao + Valor_Juros + Valor_Multa + Valor_Ajuste - Valor_Desconto
+        End Get
+    End Property
+
+    ''' <summary>What is still owed of this account after the settlement.</summary>
+    Public ReadOnly Property Valor_Restante As Decimal
+        Get
+            Return Math.Max(Valor_Devido - Valor_Recebido, 0D)
+        End Get
+    End Property
 
 End Class
