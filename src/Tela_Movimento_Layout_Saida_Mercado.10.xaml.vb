@@ -527,6 +527,11 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
         End Try
     End Sub
 
+    ''' <summary>The interface's CF-e SAT sending is the SAT button's.</summary>
+    Public Sub Chamar_Enviar_SAT() Implements ITela_Movimento.Enviar_SAT
+        B_SAT_MouseUp()
+    End Sub
+
     ''' <summary>
     ''' The SAT menu's extract and e-mail entries open the sale's SAT screen, as B_SAT does, and run
     ''' that screen's own extract printing and e-mail sending, with its checks.
