@@ -24,6 +24,8 @@ Public Class Classe_Movimento_NFe
     Public Event Chama_Tela_Data_Saida()
     Public Event Terminou_Enviar()
     Public Event Exibir_Tela_Observacoes(Controlador_Movimento As Classe_Movimento)
+    ''' <summary>The note of the movement was authorised: the screen prints its DANFE.</summary>
+    Public Event Processar_Impressao_Danfe()
 
     Private ReadOnly _Tipo_Movimento As Tipo_Movimento
     Private ReadOnly _Identificacao_Documento As Identificacao_Documento
@@ -107,6 +109,12 @@ Public Class Classe_Movimento_NFe
             Envia_Propriedade_Alterada("Mensagem")
         End Set
     End Property
+
+    ''' <summary>The last sending or query of the movement's note failed.</summary>
+    Public Property Nota_Enviada_Com_Erro As Boolean
+
+    ''' <summary>The error just raised was already dealt with by the controller: the screen skips showing it once.</summary>
+    Public Property Tratou_Erro_Exit_Sub As Boolean
 
     ''' <summary>The errors of the last sending, one line per note.</summary>
     Public ReadOnly Property Lista_Erros As New System.Collections.ObjectModel.ObservableCollection(Of String)
@@ -299,6 +307,35 @@ Public Class Classe_Movimento_NFe
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Asks the SEFAZ the answer to the sending of the movement's note (of the model of Identificacao): when it was
+    ''' authorised (cStat 100) the protocol is written and Processar_Impressao_Danfe is raised; otherwise the note keeps
+    ''' the SEFAZ's reason and Nota_Enviada_Com_Erro is set.
+    ''' </summary>
+    Public Sub Consultar_Recibo_Autorizacao(Identificacao As Identificacao_Documento)
+        Nota_Enviada_Com_Erro = False
+        Try
+            If _Controlador_Movimento Is Nothing OrElse Not Acha1(_Controlador_Movimento.Linha.Ordem, Identificacao) Then
+                Throw New InvalidOperationException("A nota do movimento não foi encontrada.")
+            End If
+            Item_Selecionado = Linha
+            Dim Resposta = Retorno_Consulta_Situacao.Ler(New Servico_NFe_SEFAZ().Consultar_Situacao(Linha.Chave_Acesso, UF_Filial(), True))
+            RetconsSitNFe = Resposta
+            If Resposta.cStat = 100 Then
+                Linha.Protocolo_Autorizacao = Resposta.nProt
+                Gravar_Situacao(Linha, "A", Resposta.xMotivo)
+                RaiseEvent Processar_Impressao_Danfe()
+            Else
+                Nota_Enviada_Com_Erro = True
+                Gravar_Situacao(Linha, "E", Resposta.cStat & " - " & Resposta.xMotivo)
+            End If
+        Catch ex As Exception
+            Nota_Enviada_Com_Erro = True
+            Mensagem = ex.Message
+            RaiseEvent Erro(ex)
+        End Try
+    End Sub
+
     ''' <summary>Saves a note refused by the SEFAZ with its answer, so it can be looked at (E-mail of the error).</summary>
     Public Function Enviar_Documento_Com_Erro_Por_Email(Nota As View_Movimento_Resumo_NFe) As Task
         Return Task.Run(Sub() Gravar_Situacao(Nota, "E", Nota.Mensagem_Retorno))
@@ -311,6 +348,7 @@ Public Class Classe_Movimento_NFe
             If Gravada Is Nothing Then Exit Sub
             Gravada.Situacao = Situacao
             Gravada.Mensagem_Retorno = Mensagem_Retorno
+            Gravada.Protocolo_Autorizacao = Nota.Protocolo_Autorizacao
             Contexto.SaveChanges()
         End Using
         Nota.Situacao = Situacao
