@@ -42,4 +42,30 @@ Public Class Mensagens_Testes
         Assert.Equal("Assunto", Erro.Nome_Campo)
     End Sub
 
+    <Fact>
+    Public Sub Manutencao_Apaga_O_Que_A_Regra_Nao_Mantem()
+        Dim Controlador As New Classe_Mensagens
+        Dim Mensagens = {New View_Mensagens With {.Ordem = 1, .Data_Envio = New Date(2026, 3, 1)},
+                         New View_Mensagens With {.Ordem = 2, .Data_Envio = New Date(2026, 3, 9)},
+                         New View_Mensagens With {.Ordem = 3, .Data_Envio = New Date(2026, 3, 10)}}
+        Dim Hoje = New Date(2026, 3, 10)
+
+        Controlador.Check_Quantidade = True
+        Controlador.Quantidade_Mensagens_Manter = 2
+        Assert.Equal({1}, Controlador.Mensagens_A_Apagar(Mensagens, Hoje))
+
+        Controlador.Check_Quantidade = False
+        Controlador.Check_Dias = True
+        Controlador.Quantidade_Dias_Manter = 1
+        Assert.Equal({2, 1}, Controlador.Mensagens_A_Apagar(Mensagens, Hoje))
+
+        Controlador.Check_Dias = False
+        Controlador.Data_Inicio_Manter = New Date(2026, 3, 1)
+        Controlador.Data_Fim_Manter = New Date(2026, 3, 9)
+        Assert.Equal({3}, Controlador.Mensagens_A_Apagar(Mensagens, Hoje))
+
+        Controlador.Check_Tudo = True
+        Assert.Equal({3, 2, 1}, Controlador.Mensagens_A_Apagar(Mensagens, Hoje))
+    End Sub
+
 End Class

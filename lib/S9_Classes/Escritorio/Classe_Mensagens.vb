@@ -57,6 +57,45 @@ Public Class Classe_Mensagens
     Public ReadOnly Property Detalhe_Funcionario_Envio_Filtro As New Detalhes_Sub_Tabela(Of Funcionarios)(S9DbContext.Conexao, "Codigo", "Apelido", "Ordem")
     Public ReadOnly Property Detalhe_Funcionario_Recebimento_Filtro As New Detalhes_Sub_Tabela(Of Funcionarios)(S9DbContext.Conexao, "Codigo", "Apelido", "Ordem")
 
+    ''' <summary>Which contacts the writing screen offers ("Contatos - Todos", "Contatos - Recentes", "Contatos - Grupos").</summary>
+    Public Property Tipo_Lista_Contatos_Selecionada As String = "Contatos - Todos"
+
+    ''' <summary>Whether a folder is being named or renamed on the folders manager.</summary>
+    Public Property Editando_Pasta As Boolean
+
+    Private _Controlador_Funcionarios As S9Classe_Dados(Of Funcionarios)
+
+    ''' <summary>The employees a message can be sent to (the active ones, by nickname), read when first asked.</summary>
+    Public ReadOnly Property Controlador_Funcionarios As S9Classe_Dados(Of Funcionarios)
+        Get
+            If _Controlador_Funcionarios Is Nothing Then
+                _Controlador_Funcionarios = New S9Classe_Dados(Of Funcionarios)(Conexao, Caminho_ArqID)
+                _Controlador_Funcionarios.Executa_Pesquisa(_Controlador_Funcionarios.Contexto_Lista.Set(Of Funcionarios)().
+                    Where(Function(F) Not F.Inativo).OrderBy(Function(F) F.Apelido), 1, Sem_Rastreamento:=True)
+            End If
+            Return _Controlador_Funcionarios
+        End Get
+    End Property
+
+    ''' <summary>The photo file of the employee ("" when he has none).</summary>
+    Public Function Retorna_Foto(Ordem_Funcionario As Integer) As String
+        Dim Foto = Contexto_Linha.Set(Of Funcionarios)().Where(Function(F) F.Ordem = Ordem_Funcionario).Select(Function(F) F.Foto_Imagem).FirstOrDefault()
+        Return If(Foto, "")
+    End Function
+
+    ''' <summary>The photo of the employee, for the header of a message (Nothing when he has none or the file is missing).</summary>
+    Public Function Retorna_Foto_Usuario(Ordem_Funcionario As Integer) As Windows.Media.ImageSource
+        Dim Arquivo = Retorna_Foto(Ordem_Funcionario)
+        If Arquivo = "" OrElse Not IO.File.Exists(Arquivo) Then Return Nothing
+        Dim Imagem As New Windows.Media.Imaging.BitmapImage
+        Imagem.BeginInit()
+        Imagem.CacheOption = Windows.Media.Imaging.BitmapCacheOption.OnLoad
+        Imagem.UriSource = New Uri(IO.Path.GetFullPath(Arquivo))
+        Imagem.EndInit()
+        Imagem.Freeze()
+        Return Imagem
+    End Function
+
     Private _Ordem_Funcionario_Pesquisa As Integer
     Private _Texto_Pesquisa As String = ""
 
@@ -317,6 +356,102 @@ Public Class Classe_Mensagens
             Mensagem.Ordem = Linha_Gravar.Ordem
         End Using
     End Sub
+
+#End Region
+
+#Region "Manutenção"
+
+    ''' <summary>A folder of an employee with how many messages it holds, for the maintenance screen.</summary>
+    Public Class Pasta_Gerenciador
+        Public Property Pasta As String
+        Public Property Quantidade As Integer
+    End Class
+
+    ''' <summary>The folders of the employee whose messages are kept or deleted.</summary>
+    Public ReadOnly Property Lista_Pastas_Gerenciador As New ObservableCollection(Of Pasta_Gerenciador)
+
+    Private _Selecionado_Lista_Pastas As Pasta_Gerenciador
+
+    ''' <summary>The folder chosen on the maintenance screen (it becomes the folder listed).</summary>
+    Public Property Selecionado_Lista_Pastas As Pasta_Gerenciador
+        Get
+            Return _Selecionado_Lista_Pastas
+        End Get
+        Set(value As Pasta_Gerenciador)
+            _Selecionado_Lista_Pastas = value
+            If value IsNot Nothing Then Pasta_Atual = value.Pasta
+            Envia_Propriedade_Alterada("Selecionado_Lista_Pastas")
+        End Set
+    End Property
+
+    ''' <summary>What is kept of the folder: nothing (Check_Tudo), the newest messages (Check_Quantidade), those of the last
+    ''' days (Check_Dias) or those of a period (Data_Inicio_Manter to Data_Fim_Manter).</summary>
+    Public Property Check_Tudo As Boolean
+    Public Property Check_Quantidade As Boolean
+    Public Property Check_Dias As Boolean
+    Public Property Quantidade_Mensagens_Manter As Integer
+    Public Property Quantidade_Dias_Manter As Integer
+    Public Property Data_Inicio_Manter As Date?
+    Public Property Data_Fim_Manter As Date?
+
+    ''' <summary>Lists the employee's folders with how many messages each holds.</summary>
+    Public Sub Pesquisar_Pastas_Funcionario_Gerenciador(Ordem_Funcionario As Integer)
+        Dim Pastas = Contexto_Linha.Set(Of View_Mensagens_Funcionarios)().Where(Function(C) C.Ordem_Funcionario = Ordem_Funcionario).
+            GroupBy(Function(C) C.Pasta).Select(Function(G) New With {.Pasta = G.Key, .Quantidade = G.Count()}).OrderBy(Function(P) P.Pasta).ToList()
+        Lista_Pastas_Gerenciador.Clear()
+        For Each Pasta In Pastas
+            Lista_Pastas_Gerenciador.Add(New Pasta_Gerenciador With {.Pasta = Pasta.Pasta, .Quantidade = Pasta.Quantidade})
+        Next
+    End Sub
+
+    ''' <summary>Checks the folder and what is kept before the messages are deleted.</summary>
+    Public Sub Valida_Campos_Gerenciador()
+        If Selecionado_Lista_Pastas Is Nothing Then Throw New Campo_Obrigatorio_Branco("Pasta", "Selecione a pasta.")
+        If Check_Tudo Then Exit Sub
+        If Check_Quantidade Then
+            If Quantidade_Mensagens_Manter < 1 OrElse Quantidade_Mensagens_Manter > 999999999 Then Throw New Campo_Obrigatorio_Branco("Quantidade mensagens", "Informe quantas mensagens manter (entre 1 e 999999999).")
+        ElseIf Check_Dias Then
+            If Quantidade_Dias_Manter < 1 OrElse Quantidade_Dias_Manter > 999999999 Then Throw New Campo_Obrigatorio_Branco("Dias a manter", "Informe quantos dias manter (entre 1 e 999999999).")
+        Else
+            If Not Data_Inicio_Manter.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Inicial")
+            If Not Data_Fim_Manter.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Final")
+            If Data_Inicio_Manter.Value > Data_Fim_Manter.Value Then Throw New Campo_Incorreto("Data Inicial", "A data inicial deve ser anterior à data final.")
+        End If
+    End Sub
+
+    ''' <summary>Deletes the employee's copies of the listed messages (the folder's) that are not kept.</summary>
+    Public Function Exclui_Mensagens_Gerenciador(Mensagens As IEnumerable, Ordem_Funcionario As Integer) As Task
+        Dim Lista = Mensagens.Cast(Of View_Mensagens)().ToList()
+        Dim Apagar = Mensagens_A_Apagar(Lista, Date.Today)
+        Dim Pasta = Pasta_Atual
+        Dim Ordens_Copias = Lista.Where(Function(M) Apagar.Contains(M.Ordem)).SelectMany(Function(M) M.View_Mensagens_Funcionarios).
+            Where(Function(C) C.Ordem_Funcionario = Ordem_Funcionario AndAlso C.Pasta = Pasta).Select(Function(C) C.Ordem).ToList()
+        Return Task.Run(Sub()
+                            Using Contexto = Novo_Contexto()
+                                Contexto.Set(Of View_Mensagens_Funcionarios)().RemoveRange(Contexto.Set(Of View_Mensagens_Funcionarios)().Where(Function(C) Ordens_Copias.Contains(C.Ordem)).ToList())
+                                Contexto.SaveChanges()
+                                Apagar_Sem_Copias(Contexto)
+                            End Using
+                        End Sub)
+    End Function
+
+    ''' <summary>The Ordem of the messages not kept under the chosen rule (Hoje: the day the last days count from).</summary>
+    Public Function Mensagens_A_Apagar(Mensagens As IEnumerable(Of View_Mensagens), Hoje As Date) As List(Of Integer)
+        Dim Lista = Mensagens.OrderByDescending(Function(M) M.Data_Envio).ToList()
+        Dim Mantidas As IEnumerable(Of View_Mensagens)
+        If Check_Tudo Then
+            Mantidas = {}
+        ElseIf Check_Quantidade Then
+            Mantidas = Lista.Take(Quantidade_Mensagens_Manter)
+        ElseIf Check_Dias Then
+            Dim Desde = Hoje.Date.AddDays(-(Quantidade_Dias_Manter - 1))
+            Mantidas = Lista.Where(Function(M) M.Data_Envio >= Desde)
+        Else
+            Mantidas = Lista.Where(Function(M) M.Data_Envio.Date >= Data_Inicio_Manter.Value.Date AndAlso M.Data_Envio.Date <= Data_Fim_Manter.Value.Date)
+        End If
+        Dim Ordens_Mantidas = Mantidas.Select(Function(M) M.Ordem).ToList()
+        Return Lista.Select(Function(M) M.Ordem).Where(Function(O) Not Ordens_Mantidas.Contains(O)).ToList()
+    End Function
 
 #End Region
 
