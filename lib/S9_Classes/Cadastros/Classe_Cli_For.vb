@@ -69,7 +69,7 @@ Public Class Classe_Cli_For
         Dim Tipos = Filtro.Tipos_Selecionados()
         Consulta = Consulta.Where(Function(C) Tipos.Contains(C.Tipo))
 
-        If Not Filtro.Todos_Ativo_Inativo Then
+        If Not Filtro.Todos_Ativo_Inativo AndAlso Filtro.Ativo <> Filtro.Inativo Then
             If Filtro.Ativo Then
                 Consulta = Consulta.Where(Function(C) C.Status <> 0)
             Else
@@ -77,9 +77,14 @@ Public Class Classe_Cli_For
             End If
         End If
 
+        If Filtro.Somente_Filial_Atual Then
+            Dim Filial = Ambiente.Filial_Atual.Instancia.Ordem
+            Consulta = Consulta.Where(Function(C) C.Ordem_Filial = Filial)
+        End If
+
         Dim Cidade = Filtro.Cidade
         If Not String.IsNullOrEmpty(Cidade) Then Consulta = Consulta.Where(Function(C) C.Cidade = Cidade)
-        Dim Estado = Filtro.Estado
+        Dim Estado = Filtro.UF
         If Not String.IsNullOrEmpty(Estado) Then Consulta = Consulta.Where(Function(C) C.Estado = Estado)
 
         Texto = If(Texto, "").Trim()

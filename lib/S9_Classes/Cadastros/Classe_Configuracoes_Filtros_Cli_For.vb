@@ -3,7 +3,7 @@ Imports S9_Classe_Dados
 
 ''' <summary>
 ''' The filters of the customer/supplier search, kept per branch, user and screen: the types
-''' searched (Cli_For.Tipo C, R, F, O, U, T, S), active/inactive, city, records per page and
+''' searched (Cli_For.Tipo C, R, F, O, U, T, S), active/inactive, city, branch, records per page and
 ''' whether the text matches only the start of the name.
 ''' </summary>
 Public Class Classe_Configuracoes_Filtros_Cli_For
@@ -79,13 +79,35 @@ Public Class Classe_Configuracoes_Filtros_Cli_For
         End Set
     End Property
 
-    ''' <summary>Only active (True) or only inactive (False) rows, unless Todos_Ativo_Inativo.</summary>
+    ''' <summary>
+    ''' Active rows (Ativo) and/or inactive rows (Inativo); with both, neither or Todos_Ativo_Inativo
+    ''' the search reads every row.
+    ''' </summary>
     Public Property Ativo As Boolean
         Get
             Return Valor_Campo_Tipado("Ativo", True)
         End Get
         Set(value As Boolean)
             Valor_Campo("Ativo") = value
+        End Set
+    End Property
+
+    Public Property Inativo As Boolean
+        Get
+            Return Valor_Campo_Tipado("Inativo", False)
+        End Get
+        Set(value As Boolean)
+            Valor_Campo("Inativo") = value
+        End Set
+    End Property
+
+    ''' <summary>Only the rows of the branch the user is working at.</summary>
+    Public Property Somente_Filial_Atual As Boolean
+        Get
+            Return Valor_Campo_Tipado("Somente_Filial_Atual", False)
+        End Get
+        Set(value As Boolean)
+            Valor_Campo("Somente_Filial_Atual") = value
         End Set
     End Property
 
@@ -107,12 +129,12 @@ Public Class Classe_Configuracoes_Filtros_Cli_For
         End Set
     End Property
 
-    Public Property Estado As String
+    Public Property UF As String
         Get
-            Return Valor_Campo_Tipado("Estado", "")
+            Return Valor_Campo_Tipado("UF", "")
         End Get
         Set(value As String)
-            Valor_Campo("Estado") = value
+            Valor_Campo("UF") = value
         End Set
     End Property
 
@@ -186,7 +208,9 @@ Public Class Classe_Configuracoes_Filtros_Cli_For
         Ativo = True
         Todos_Ativo_Inativo = False
         Cidade = ""
-        Estado = ""
+        UF = ""
+        Inativo = False
+        Somente_Filial_Atual = False
         Registros_Pagina = 0
         Buscar_Apenas_Pelo_Inicio = False
         Ordenar_Codigo = False

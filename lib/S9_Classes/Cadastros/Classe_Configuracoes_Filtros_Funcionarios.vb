@@ -69,13 +69,25 @@ Public Class Classe_Configuracoes_Filtros_Funcionarios
         End Set
     End Property
 
-    ''' <summary>Only active (True) or only inactive (False) rows, unless Todos_Ativo_Inativo.</summary>
+    ''' <summary>
+    ''' Active rows (Ativo) and/or inactive rows (Inativo); with both, neither or Todos_Ativo_Inativo
+    ''' the search reads every row.
+    ''' </summary>
     Public Property Ativo As Boolean
         Get
             Return Valor_Campo_Tipado("Ativo", True)
         End Get
         Set(value As Boolean)
             Valor_Campo("Ativo") = value
+        End Set
+    End Property
+
+    Public Property Inativo As Boolean
+        Get
+            Return Valor_Campo_Tipado("Inativo", False)
+        End Get
+        Set(value As Boolean)
+            Valor_Campo("Inativo") = value
         End Set
     End Property
 
@@ -114,6 +126,7 @@ Public Class Classe_Configuracoes_Filtros_Funcionarios
         Vendedor_Tecnico = False
         Todos_Vendedor_Tecnico = True
         Ativo = True
+        Inativo = False
         Todos_Ativo_Inativo = False
         Registros_Pagina = 0
         Buscar_Apenas_Pelo_Inicio = False

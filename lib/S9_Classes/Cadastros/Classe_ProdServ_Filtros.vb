@@ -78,6 +78,16 @@ Public Class Classe_ProdServ_Filtros
     End Property
 
     ''' <summary>Rows read per page of the search (0: the screen's own).</summary>
+    ''' <summary>Whether services may be listed at all (False leaves them out whatever Tipo_Servico says).</summary>
+    Public Property Permitir_Servico As Boolean
+        Get
+            Return Valor_Campo_Tipado("Permitir_Servico", True)
+        End Get
+        Set(value As Boolean)
+            Valor_Campo("Permitir_Servico") = value
+        End Set
+    End Property
+
     Public Property Registros_Pagina As Integer
         Get
             Return Valor_Campo_Tipado("Registros_Pagina", 0)
@@ -104,7 +114,7 @@ Public Class Classe_ProdServ_Filtros
         If Tipo_Edicao Then Tipos.Add("E")
         If Tipo_Lote Then Tipos.Add("L")
         If Tipo_Serie Then Tipos.Add("S")
-        If Tipo_Servico Then Tipos.Add("V")
+        If Tipo_Servico AndAlso Permitir_Servico Then Tipos.Add("V")
         Return Tipos
     End Function
 
@@ -116,6 +126,7 @@ Public Class Classe_ProdServ_Filtros
         Tipo_Lote = True
         Tipo_Serie = True
         Tipo_Servico = True
+        Permitir_Servico = True
         Registros_Pagina = 0
         Buscar_Apenas_Pelo_Inicio = False
     End Sub
