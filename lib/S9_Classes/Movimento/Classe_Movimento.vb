@@ -209,6 +209,22 @@ Public MustInherit Class Classe_Movimento
         End Get
     End Property
 
+    ''' <summary>
+    ''' A note model for the movement when it has none: the screen's default, once the operation
+    ''' allows notes.
+    ''' </summary>
+    Public Sub Atualiza_Modelo_Nota()
+        If Linha Is Nothing OrElse Not String.IsNullOrEmpty(Linha.Modelo_Nota) Then Exit Sub
+        If Controlador_Operacoes.Linha IsNot Nothing AndAlso Not Controlador_Operacoes.Linha.Permite_Nota Then Exit Sub
+        Linha.Modelo_Nota = Configuracoes_Movimento.MODELO_NOTA_PADRAO
+    End Sub
+
+    ''' <summary>The buyer's presence indicator of the movement when it has none: the screen's default.</summary>
+    Public Sub Atualiza_Indicador_Presencial()
+        If Linha Is Nothing OrElse Not String.IsNullOrEmpty(Linha.Indicador_Presencial) Then Exit Sub
+        Linha.Indicador_Presencial = Configuracoes_Movimento.INDICADOR_PRESENCIAL_PADRAO
+    End Sub
+
     Protected Overridable Function Criar_Controlador_Operacoes() As Classe_Operacoes_Movimento
         If Entrada_Saida_Enum = Tipos_Operacao.Entrada Then Return New Classe_Operacoes_Movimento_Entrada
         Return New Classe_Operacoes_Movimento_Saida

@@ -67,6 +67,13 @@ Public MustInherit Class Classe_Movimento_Item
         End Get
     End Property
 
+    ''' <summary>Every item of the list, as a list of its own.</summary>
+    Public ReadOnly Property Lista_Tipo As List(Of Movimento_Item)
+        Get
+            Return _Lista.ToList
+        End Get
+    End Property
+
     Public ReadOnly Property Lista_Produtos As List(Of Movimento_Item)
         Get
             Return _Lista.Where(Function(I) Not E_Servico(I)).ToList
