@@ -477,4 +477,24 @@ Public Class Financeiro_Contas
         End Set
     End Property
 
+    Private _Ordem_Formas_Recebimento_Pagamento As Integer
+    Public Property Ordem_Formas_Recebimento_Pagamento As Integer
+        Get
+            Return _Ordem_Formas_Recebimento_Pagamento
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Formas_Recebimento_Pagamento, value)
+        End Set
+    End Property
+
+    Private _Ordem_Formas_Recebimento_Pagamento_Origem As Integer
+    Public Property Ordem_Formas_Recebimento_Pagamento_Origem As Integer
+        Get
+            Return _Ordem_Formas_Recebimento_Pagamento_Origem
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Formas_Recebimento_Pagamento_Origem, value)
+        End Set
+    End Property
+
 End Class

@@ -15,6 +15,18 @@ Public Class Classe_Administradora_Cartoes
     Public ReadOnly Property Detalhe_Bandeira As New Detalhes_Sub_Tabela(Of Bandeiras, Administradoras_Cartao)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
     Public ReadOnly Property Controlador_Cartao_Filial As New Classe_Administradora_Cartoes_Filial
 
+    Private _Controlador_Permissoes As Permissoes_Administradora_Cartoes
+
+    ''' <summary>What the employee logged in may do with the administrator's branches (read on first use).</summary>
+    Public ReadOnly Property Controlador_Permissoes As Permissoes_Administradora_Cartoes
+        Get
+            If _Controlador_Permissoes Is Nothing Then
+                _Controlador_Permissoes = New Permissoes_Administradora_Cartoes(If(Ambiente.Usuario_Atual.Instancia Is Nothing, 0, CInt(Ambiente.Usuario_Atual.Instancia.Ordem)))
+            End If
+            Return _Controlador_Permissoes
+        End Get
+    End Property
+
     ''' <summary>The kinds of card an administrator may be.</summary>
     Public Shared ReadOnly Property Tipos_Cartao As Tipos_Conta() = {Tipos_Conta.Cart_o_de_Cr_dito, Tipos_Conta.Cart_o_de_D_bito, Tipos_Conta.Cart_o_de_Conv_nio}
 

@@ -29,6 +29,8 @@ Public Class Classe_Financeiro_Contas_Filtros_v2
     Public ReadOnly Property Detalhe_Plano_Contas As New Detalhes_Sub_Tabela(Of Plano_Contas3, Financeiro_Contas)(Conexao, "Codigo", "Nome", "Ordem")
     Public ReadOnly Property Detalhe_Centro_Custos As New Detalhes_Sub_Tabela(Of Centro_Custo, Financeiro_Contas)(Conexao, "Codigo", "Nome", "Ordem")
     Public ReadOnly Property Detalhe_Conta_Bancaria As New Detalhes_Sub_Tabela(Of Contas_Bancarias, Financeiro_Contas)(Conexao, "Codigo", "Nome", "Ordem")
+    ''' <summary>The supplier (bank) the cheques were sent to in custody or discount.</summary>
+    Public ReadOnly Property Detalhe_Fornecedor_Custodia As New Detalhes_Sub_Tabela(Of Cli_For, Detalhe_Sub_Tabela_Padrao)(Conexao, "Codigo", "Nome", "Ordem")
     Public ReadOnly Property Detalhe_Adm_Cartao As New Detalhes_Sub_Tabela(Of Administradoras_Cartao, Financeiro_Contas)(Conexao, "Codigo", "Nome", "Codigo")
 
     ''' <summary>The layout of the search these filters belong to (its first fields and group of account kinds).</summary>
@@ -116,7 +118,7 @@ Public Class Classe_Financeiro_Contas_Filtros_v2
             Envia_Propriedade_Alterada(P.Name)
         Next
         Lista_Cheques_Carnes.Clear()
-        For Each D In {Detalhe_Cli_For, Detalhe_Vendedor, Detalhe_Plano_Contas, Detalhe_Centro_Custos, Detalhe_Conta_Bancaria, Detalhe_Adm_Cartao}
+        For Each D As Detalhes_Sub_Tabela In {Detalhe_Cli_For, Detalhe_Fornecedor_Custodia, Detalhe_Vendedor, Detalhe_Plano_Contas, Detalhe_Centro_Custos, Detalhe_Conta_Bancaria, Detalhe_Adm_Cartao}
             D.Inicializar()
         Next
     End Sub
@@ -129,7 +131,7 @@ Public Class Classe_Financeiro_Contas_Filtros_v2
     Public Sub Validar()
         Validar_Periodo(Check_Emissao, Data_Emissao_De, Data_Emissao_Ate, "Data de Emissão")
         Validar_Periodo(Check_Vencimento, Data_Vencimento_De, Data_Vencimento_Ate, "Data de Vencimento")
-        If Por_Fornecedor_Custodia_Obrigatorio AndAlso Ordem_Informada(Detalhe_Cli_For) = 0 Then Throw New Campo_Obrigatorio_Branco("Fornecedor")
+        If Por_Fornecedor_Custodia_Obrigatorio AndAlso Ordem_Informada(Detalhe_Fornecedor_Custodia) = 0 Then Throw New Campo_Obrigatorio_Branco("Fornecedor")
         If Por_Banco_Obrigatorio AndAlso Ordem_Informada(Detalhe_Conta_Bancaria) = 0 Then Throw New Campo_Obrigatorio_Branco("Conta Bancária")
     End Sub
 
@@ -191,6 +193,8 @@ Public Class Classe_Financeiro_Contas_Filtros_v2
         If Check_Caixa AndAlso Caixa <> 0 Then Consulta = Consulta.Where(Function(C) C.Ordem_Caixa = Caixa)
         Dim Cli_For = Ordem_Informada(Detalhe_Cli_For)
         If Cli_For <> 0 Then Consulta = Consulta.Where(Function(C) C.Ordem_Cli_For = Cli_For)
+        Dim Fornecedor_Custodia = Ordem_Informada(Detalhe_Fornecedor_Custodia)
+        If Fornecedor_Custodia <> 0 Then Consulta = Consulta.Where(Function(C) C.Ordem_Fornecedor_Custodia_Desconto = Fornecedor_Custodia)
         Dim Vendedor = Ordem_Informada(Detalhe_Vendedor)
         If Vendedor <> 0 Then Consulta = Consulta.Where(Function(C) C.Ordem_Vendedor1 = Vendedor OrElse C.Ordem_Vendedor2 = Vendedor)
         Dim Plano = Ordem_Informada(Detalhe_Plano_Contas)

@@ -28,6 +28,18 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
         Configuracoes = New Classe_Financeiro_Contas_Configuracoes_v2(Tipo_RecPag, Tela_Origem)
     End Sub
 
+    Private _Permissoes As Permissoes_Lancamento_Contas
+
+    ''' <summary>What the employee logged in may do on the entry (read on first use).</summary>
+    Public ReadOnly Property Permissoes As Permissoes_Lancamento_Contas
+        Get
+            If _Permissoes Is Nothing Then
+                _Permissoes = New Permissoes_Lancamento_Contas(If(Ambiente.Usuario_Atual.Instancia Is Nothing, 0, CInt(Ambiente.Usuario_Atual.Instancia.Ordem)))
+            End If
+            Return _Permissoes
+        End Get
+    End Property
+
     Private Shared Function Codigo(Valor As System.Enum) As String
         Return Classe_Financeiro_Contas_Filtros_v2.Codigo(Valor)
     End Function
@@ -161,6 +173,55 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
     Public Sub Edita_Item_Lista(Item As IFinanceiro_Contas)
         If Item Is Nothing Then Exit Sub
         Acha1(Item.Ordem, Nothing, True)
+    End Sub
+
+    ''' <summary>How many accounts were settled together with the account being edited (1 when settled alone or not settled).</summary>
+    Public ReadOnly Property Total_Contas_Agrupadas As Integer
+        Get
+            If Linha Is Nothing OrElse Linha.Ordem_Formas_Recebimento_Pagamento = 0 Then Return 1
+            Dim Registro = Linha.Ordem_Formas_Recebimento_Pagamento
+            Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+                Return Math.Max(1, Contexto.Set(Of Financeiro_Contas)().Count(Function(C) C.Ordem_Formas_Recebimento_Pagamento = Registro))
+            End Using
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Undoes the settlement of the account being edited and of those settled with it: they are open again without
+    ''' what was paid, and the accounts the settlement made (the rest of one paid in part, its cheques, card slips
+    ''' and installments) and the settlement are deleted. Raises Campo_Incorreto when the account was not settled
+    ''' or when an account the settlement made was settled since.
+    ''' </summary>
+    Public Sub Desefetivar()
+        If Linha Is Nothing OrElse Linha.Ordem_Formas_Recebimento_Pagamento = 0 Then
+            Throw New Campo_Incorreto("Situação", "Esta conta não foi recebida ou paga por esta tela.")
+        End If
+        Dim Registro = Linha.Ordem_Formas_Recebimento_Pagamento
+        Dim Aberto = Codigo(Situacao_Conta.Em_Aberto)
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Contas = Contexto.Set(Of Financeiro_Contas)()
+            Dim Geradas = Contas.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).ToList()
+            If Geradas.Any(Function(C) C.Situacao <> Aberto OrElse C.Valor_Pago <> 0) Then
+                Throw New Campo_Incorreto("Situação", "Contas geradas neste recebimento já foram baixadas; desfaça-as antes.")
+            End If
+            Contas.RemoveRange(Geradas)
+            For Each Conta In Contas.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento = Registro).ToList()
+                Conta.Valor_Pago -= Conta.Valor_Total_Cobrado
+                Conta.Valor_Total_Cobrado = 0
+                Conta.Valor_Juros = 0
+                Conta.Valor_Multa = 0
+                Conta.Valor_Desconto = 0
+                Conta.Data_Pagamento = Nothing
+                Conta.Situacao = Aberto
+                Conta.Ordem_Formas_Recebimento_Pagamento = 0
+            Next
+            Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)().RemoveRange(
+                Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)().Where(Function(F) F.Ordem_Formas_Recebimento_Pagamento = Registro).ToList())
+            Dim Recebimento = Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Find(Registro)
+            If Recebimento IsNot Nothing Then Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Remove(Recebimento)
+            Contexto.SaveChanges()
+        End Using
+        Acha1(Linha.Ordem, Nothing, True)
     End Sub
 
 End Class

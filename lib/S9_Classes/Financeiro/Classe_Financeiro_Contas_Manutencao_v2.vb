@@ -51,7 +51,8 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
     ''' it (Confirmar_Recebimento), shares it among them (Ratear_Valores) and writes, in one save, each account's
     ''' interest, fine, discount and what was paid of it (settled when paid in full; when paid in part, settled for
     ''' that part with a new open account of the rest, related to it), the settlement with its cheques, card slips
-    ''' and installments, and the new open accounts those make. Abrir_Modal_Senha is the screen's concern (the
+    ''' and installments, and the new open accounts those make. The accounts settled keep the settlement's Ordem
+    ''' (Ordem_Formas_Recebimento_Pagamento), the accounts it made keep it as their origin. Abrir_Modal_Senha is the screen's concern (the
     ''' password is asked before calling). True when something was settled.
     ''' </summary>
     Public Function Receber(clientes_Select As IEnumerable, Optional Abrir_Modal_Senha As Boolean = False) As Task(Of Boolean)
@@ -71,6 +72,8 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
             Dim Contas = Contexto.Set(Of Financeiro_Contas)()
             Dim Primeira As Financeiro_Contas = Nothing
+            Dim Liquidadas As New List(Of Financeiro_Contas)
+            Dim Restantes As New List(Of Financeiro_Contas)
             For Each Info In Formas.Lista_Informacoes_Contas.Where(Function(I) I.Ordem_Conta <> 0 AndAlso I.Valor_Recebido > 0)
                 Dim Ordem_Conta = Info.Ordem_Conta
                 Dim Conta = Contas.Where(Function(C) C.Ordem = Ordem_Conta).FirstOrDefault()
@@ -84,13 +87,15 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
                 Conta.Data_Pagamento = Data
                 Conta.Ordem_Caixa = Formas.Linha.Ordem_Caixa
                 Conta.Situacao = Efetivada
+                Liquidadas.Add(Conta)
                 If Info.Valor_Restante > 0 Then
-                    Contas.Add(New Financeiro_Contas With {
+                    Restantes.Add(New Financeiro_Contas With {
                         .Pagar_Receber = Conta.Pagar_Receber, .Tipo = Conta.Tipo, .Tipo_Conta = Conta.Tipo_Conta, .Descricao = Conta.Descricao,
                         .Ordem_Cli_For = Conta.Ordem_Cli_For, .Ordem_Filial = Conta.Ordem_Filial, .Ordem_Plano_Contas3 = Conta.Ordem_Plano_Contas3,
                         .Ordem_Centro_Custo = Conta.Ordem_Centro_Custo, .Ordem_Pai = Conta.Ordem_Pai, .Ordem_Financeiro_Relacao = Conta.Ordem,
                         .Data_Emissao = Data, .Data_Vencimento = If(Conta.Data_Vencimento, Data), .Valor_Base = Info.Valor_Restante,
                         .Valor_Total = Info.Valor_Restante, .Situacao = Aberto, .Tela_Origem = Tela_Origem.ToString()})
+                    Contas.Add(Restantes.Last())
                 End If
                 Recebeu = True
             Next
@@ -99,6 +104,12 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
             Dim Registro = Formas.Linha
             Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Add(Registro)
             Contexto.SaveChanges()
+            For Each Conta In Liquidadas
+                Conta.Ordem_Formas_Recebimento_Pagamento = Registro.Ordem
+            Next
+            For Each Conta In Restantes
+                Conta.Ordem_Formas_Recebimento_Pagamento_Origem = Registro.Ordem
+            Next
 
             Dim Formas_Contas = Formas.Controlador_Cheques.Lista_Formas_Contas.Concat(Formas.Controlador_Cartoes.Lista_Formas_Contas).
                                 Concat(Formas.Controlador_Parcelamento.Lista_Formas_Contas).ToList()
@@ -113,7 +124,8 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
                     .Valor_Base = Forma.Valor, .Valor_Total = Forma.Valor, .Valor_Taxa = Forma.Valor_Taxa, .Situacao = Aberto,
                     .Cheque_Numero = Forma.Cheque_Numero, .Cheque_Chave_Unica = Forma.Cheque_Chave_Unica, .Ordem_Banco = Forma.Ordem_Banco,
                     .Cartao_Numero = Forma.Cartao_Numero, .Ordem_Administradora_Cartao = Forma.Ordem_Administradora_Cartao,
-                    .Ordem_Conta_Bancaria = Forma.Ordem_Conta_Bancaria, .Conta_Prevista = Forma.Conta_Prevista, .Tela_Origem = Tela_Origem.ToString()})
+                    .Ordem_Conta_Bancaria = Forma.Ordem_Conta_Bancaria, .Conta_Prevista = Forma.Conta_Prevista, .Tela_Origem = Tela_Origem.ToString(),
+                    .Ordem_Formas_Recebimento_Pagamento_Origem = Registro.Ordem})
             Next
             Contexto.SaveChanges()
         End Using
