@@ -1,0 +1,27 @@
+Imports S9_Ambiente
+Imports S9_Utilitarios_Dados
+
+''' <summary>
+''' The card payment (TEF) settings of the installation: the folder where the TEF manager exchanges its request and
+''' answer files (kept in the general settings, CAMINHO_GERENCIADOR_TEF).
+''' </summary>
+Public Class Classe_Configuracoes_TEF
+
+    Private ReadOnly _Configuracoes As New Classe_Configuracoes_Gerais
+
+    Public Property CAMINHO_GERENCIADOR_PADRAO As String
+        Get
+            Return If(_Configuracoes.CAMINHO_GERENCIADOR_TEF, "")
+        End Get
+        Set(value As String)
+            _Configuracoes.CAMINHO_GERENCIADOR_TEF = value
+        End Set
+    End Property
+
+    ''' <summary>Writes the settings; the folder is in use at once.</summary>
+    Public Sub Salvar_Configuracoe()
+        _Configuracoes.Salvar_Configuracoes(True)
+        Ambiente.Fiscal.TEF.Instancia.Caminho_Gerenciador = CAMINHO_GERENCIADOR_PADRAO
+    End Sub
+
+End Class
