@@ -33,6 +33,16 @@ Public Class Classe_Cli_For
     ''' <summary>Whether the searches read the photos of the rows (the full search layout shows them).</summary>
     Public Property Pesquisar_Fotos As Boolean
 
+    Private _Configuracao As Classe_Cli_For_Configuracoes
+
+    ''' <summary>The settings of the register (read on first use).</summary>
+    Public ReadOnly Property Configuracao As Classe_Cli_For_Configuracoes
+        Get
+            If _Configuracao Is Nothing Then _Configuracao = New Classe_Cli_For_Configuracoes
+            Return _Configuracao
+        End Get
+    End Property
+
     ''' <summary>Why the last search by code found nothing ("" when it found the row).</summary>
     Public Property Mensagem_Erro_Busca As String = ""
 
@@ -143,6 +153,23 @@ Public Class Classe_Cli_For
             Return Outro.Codigo & " - " & Outro.Nome
         End Using
     End Function
+
+    ''' <summary>
+    ''' Throws Campo_Incorreto when the code (0: the row's own) lies outside the code range the
+    ''' settings give to the row's type.
+    ''' </summary>
+    Public Sub Verifica_Faixa_Codigo(Codigo As Long)
+        If Codigo = 0 AndAlso Linha IsNot Nothing Then Long.TryParse(Linha.Codigo, Codigo)
+        Dim Faixa = Configuracao.Faixa_Codigo(If(Linha Is Nothing, "", Linha.Tipo))
+        Verificar_Faixa(Codigo, Faixa.Item1, Faixa.Item2)
+    End Sub
+
+    ''' <summary>Throws Campo_Incorreto when Codigo lies outside De..Ate (0 at either end: no limit there).</summary>
+    Public Shared Sub Verificar_Faixa(Codigo As Long, De As Long, Ate As Long)
+        If (De > 0 AndAlso Codigo < De) OrElse (Ate > 0 AndAlso Codigo > Ate) Then
+            Throw New S9_Excecao.Excecoes.Validacao.Campo_Incorreto("Código", "O código deve estar entre " & If(De > 0, De, 1) & " e " & If(Ate > 0, Ate.ToString(), "o maior código") & ", a faixa configurada para este tipo de cadastro.")
+        End If
+    End Sub
 
     ''' <summary>
     ''' Gives the new row the next free code of the range Minimo..Maximo (the greatest code used in

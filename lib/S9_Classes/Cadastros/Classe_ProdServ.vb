@@ -26,6 +26,16 @@ Public Class Classe_ProdServ
     Public ReadOnly Property With_Colecoes As Boolean
     Public ReadOnly Property With_Informacoes_Complementares As Boolean
 
+    Private _Configuracao As Classe_ProdServ_Configuracoes
+
+    ''' <summary>The settings of the register (read on first use).</summary>
+    Public ReadOnly Property Configuracao As Classe_ProdServ_Configuracoes
+        Get
+            If _Configuracao Is Nothing Then _Configuracao = New Classe_ProdServ_Configuracoes
+            Return _Configuracao
+        End Get
+    End Property
+
     ''' <summary>Whether the searches read the photos of the rows (the full search layout shows them).</summary>
     Public Property Pesquisar_Fotos As Boolean
 
