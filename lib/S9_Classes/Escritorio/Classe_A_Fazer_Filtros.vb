@@ -10,7 +10,7 @@ Public Class Classe_A_Fazer_Filtros
     Inherits Classe_Configuracoes_Filtros
 
     Public Sub New()
-        MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID, Filial_Atual(), Ordem_Usuario_Atual(), "A_Fazer", "Ordem_Area", True)
+        MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID, Ordem_Filial_Atual(), Ordem_Usuario_Atual(), "A_Fazer", "Ordem_Area", True)
         Detalhe_Areas.Valor_Salvar = Ordem_Area_Gravada()
     End Sub
 
@@ -49,10 +49,5 @@ Public Class Classe_A_Fazer_Filtros
         Detalhe_Areas.Valor_Salvar = Nothing
         Envia_Propriedade_Alterada("Area_Busca")
     End Sub
-
-    Private Shared Function Filial_Atual() As Integer
-        Dim Filial = Ambiente.Filial_Atual.Instancia
-        Return If(Filial Is Nothing, 0, CInt(Filial.Ordem))
-    End Function
 
 End Class
