@@ -111,4 +111,30 @@ Public Class Relatorios_Testes
                      Comprovante.DataSource.Cast(Of Relatorio_TEF.Linha_Comprovante).Select(Function(L) L.Texto))
     End Sub
 
+    <Fact>
+    Public Sub Vendas_Por_Cliente_Ordena_Do_Maior_Total_Com_Percentual_E_Acumulado()
+        Dim Clientes As New Dictionary(Of Integer, Cli_For) From {
+            {1, New Cli_For With {.Ordem = 1, .Codigo = "1", .Nome = "Ana"}}, {2, New Cli_For With {.Ordem = 2, .Codigo = "2", .Nome = "Bia"}}}
+        Dim Vendas = {New Movimento With {.Ordem_Cli_For = 1, .Preco_Final_Somado = 25D}, New Movimento With {.Ordem_Cli_For = 2, .Preco_Final_Somado = 50D},
+                      New Movimento With {.Ordem_Cli_For = 1, .Preco_Final_Somado = 25D}, New Movimento With {.Ordem_Cli_For = 2, .Preco_Final_Somado = 100D}}
+
+        Dim Linhas = Classe_Vendas_Por_Cliente_Relatorio.Totalizar_Por_Cliente(Vendas, Clientes)
+
+        Assert.Equal({"Bia", "Ana"}, Linhas.Select(Function(L) L.Nome))
+        Assert.Equal({2, 2}, Linhas.Select(Function(L) L.Quantidade))
+        Assert.Equal({150D, 50D}, Linhas.Select(Function(L) L.Total))
+        Assert.Equal({75D, 25D}, Linhas.Select(Function(L) L.Percentual))
+        Assert.Equal({75D, 100D}, Linhas.Select(Function(L) L.Percentual_Acumulado))
+    End Sub
+
+    <Fact>
+    Public Sub Curva_ABC_Poe_Cada_Cliente_Na_Classe_Onde_Comeca_A_Sua_Parte()
+        Dim Curva As New Classe_Vendas_Por_Cliente_ABC_Relatorio With {.Percentual_A = 80, .Percentual_B = 15}
+        Dim Linhas = {70D, 85D, 94D, 96D, 100D}.Select(Function(P) New Linha_Vendas_Cliente With {.Percentual_Acumulado = P}).ToList()
+
+        Curva.Classificar(Linhas)
+
+        Assert.Equal({"A", "A", "B", "B", "C"}, Linhas.Select(Function(L) L.Curva))
+    End Sub
+
 End Class

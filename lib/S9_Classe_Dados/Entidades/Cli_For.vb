@@ -416,6 +416,17 @@ Public Class Cli_For
         End Set
     End Property
 
+    ''' <summary>The class of customers the row belongs to (Cli_For_Classes).</summary>
+    Private _Ordem_Classe As Integer
+    Public Property Ordem_Classe As Integer
+        Get
+            Return _Ordem_Classe
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Classe, value)
+        End Set
+    End Property
+
     Private _Ordem_Conta_Cobranca As Integer
     Public Property Ordem_Conta_Cobranca As Integer
         Get
