@@ -51,11 +51,12 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
     ''' it (Confirmar_Recebimento), shares it among them (Ratear_Valores) and writes, in one save, each account's
     ''' interest, fine, discount and what was paid of it (settled when paid in full; when paid in part, settled for
     ''' that part with a new open account of the rest, related to it), the settlement with its cheques, card slips
-    ''' and installments, and the new open accounts those make. The accounts settled keep the settlement's Ordem
+    ''' and installments, and the new open accounts those make (described by the settlement's Descricao_Contas and
+    ''' credited to its sellers when it has them). The accounts settled keep the settlement's Ordem
     ''' (Ordem_Formas_Recebimento_Pagamento), the accounts it made keep it as their origin. Abrir_Modal_Senha is the screen's concern (the
     ''' password is asked before calling). True when something was settled.
     ''' </summary>
-    Public Function Receber(clientes_Select As IEnumerable, Optional Abrir_Modal_Senha As Boolean = False) As Task(Of Boolean)
+    Public Overridable Function Receber(clientes_Select As IEnumerable, Optional Abrir_Modal_Senha As Boolean = False) As Task(Of Boolean)
         Dim Formas = Formas_Recebimento_Pagamento
         If Formas.Lista_Informacoes_Contas.Count = 0 Then Formas.Insere_Conta_Forma_Pagamento(clientes_Select)
         Formas.Confirmar_Recebimento(True)
@@ -118,7 +119,9 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
                 If Forma.Ordem_Cli_For = 0 Then Forma.Ordem_Cli_For = Registro.Ordem_Cli_For
                 Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)().Add(Forma)
                 Contas.Add(New Financeiro_Contas With {
-                    .Pagar_Receber = Primeira.Pagar_Receber, .Tipo = Forma.Tipo, .Descricao = Primeira.Descricao, .Ordem_Cli_For = Forma.Ordem_Cli_For,
+                    .Pagar_Receber = Primeira.Pagar_Receber, .Tipo = Forma.Tipo, .Descricao = If(Formas.Descricao_Contas, Primeira.Descricao), .Ordem_Cli_For = Forma.Ordem_Cli_For,
+                    .Ordem_Vendedor1 = If(Formas.Ordem_Vendedor1 <> 0, Formas.Ordem_Vendedor1, Primeira.Ordem_Vendedor1),
+                    .Ordem_Vendedor2 = If(Formas.Ordem_Vendedor2 <> 0, Formas.Ordem_Vendedor2, Primeira.Ordem_Vendedor2),
                     .Ordem_Filial = Primeira.Ordem_Filial, .Ordem_Plano_Contas3 = Primeira.Ordem_Plano_Contas3, .Ordem_Financeiro_Relacao = Primeira.Ordem,
                     .Ordem_Caixa = Registro.Ordem_Caixa, .Data_Emissao = Data, .Data_Vencimento = Forma.Data_Vencimento,
                     .Valor_Base = Forma.Valor, .Valor_Total = Forma.Valor, .Valor_Taxa = Forma.Valor_Taxa, .Situacao = Aberto,

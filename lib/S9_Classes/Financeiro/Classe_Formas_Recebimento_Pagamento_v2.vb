@@ -58,6 +58,28 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     ''' <summary>The settlement was confirmed for less than the total, a new account being made of the rest.</summary>
     Public Property Gerou_Parcial As Boolean
 
+    ''' <summary>
+    ''' What the accounts made by the settlement are described and credited with: the note or coupon number of the
+    ''' sale, the sale's sequence, its sellers, or a description given by the screen (Descricao_Historico).
+    ''' </summary>
+    Public Property Nota As String
+    Public Property Cupom As String
+    Public Property Sequencia_Movimento_Primario As Integer
+    Public Property Ordem_Vendedor1 As Integer
+    Public Property Ordem_Vendedor2 As Integer
+    Public Property Descricao_Historico As String
+
+    ''' <summary>The description of the accounts the settlement makes.</summary>
+    Public ReadOnly Property Descricao_Contas As String
+        Get
+            If Not String.IsNullOrWhiteSpace(Descricao_Historico) Then Return Descricao_Historico
+            If Not String.IsNullOrWhiteSpace(Nota) Then Return "NF " & Nota
+            If Not String.IsNullOrWhiteSpace(Cupom) Then Return "Cupom " & Cupom
+            If Sequencia_Movimento_Primario <> 0 Then Return "Movimento " & Sequencia_Movimento_Primario
+            Return Nothing
+        End Get
+    End Property
+
     Public Sub New(Tipo_RecPag As Pagar_Receber, Tela_Origem As Tela_De_Origem,
                    Optional Ordem_Cli_For As Integer = 0, Optional Ordem_Filial As Integer = 0, Optional Valor_Cobrado As Decimal = 0,
                    Optional Lista_Informacoes_Contas As ObservableCollection(Of Informacoes_Contas_Recebimento_Pagamento) = Nothing)
