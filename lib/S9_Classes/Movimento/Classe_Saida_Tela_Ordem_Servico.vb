@@ -107,6 +107,65 @@ Public Class Classe_Saida_Tela_Ordem_Servico
         End Get
     End Property
 
+    Private _Ordem_Tabela_Preco_Produto As Integer
+    Private _Ordem_Tabela_Preco_Servico As Integer
+
+    ''' <summary>The price table of the order's parts (the settings' default until changed).</summary>
+    Public Property Ordem_Tabela_Preco_Produto As Integer
+        Get
+            If _Ordem_Tabela_Preco_Produto = 0 Then Return Controlador_Configuracao.TABELA_PRECO_PADRAO_PRODUTO_OS
+            Return _Ordem_Tabela_Preco_Produto
+        End Get
+        Set(value As Integer)
+            _Ordem_Tabela_Preco_Produto = value
+            Envia_Propriedade_Alterada("Ordem_Tabela_Preco_Produto")
+        End Set
+    End Property
+
+    ''' <summary>The price table of the order's services (the settings' default until changed).</summary>
+    Public Property Ordem_Tabela_Preco_Servico As Integer
+        Get
+            If _Ordem_Tabela_Preco_Servico = 0 Then Return Controlador_Configuracao.TABELA_PRECO_PADRAO_SERVICO_OS
+            Return _Ordem_Tabela_Preco_Servico
+        End Get
+        Set(value As Integer)
+            _Ordem_Tabela_Preco_Servico = value
+            Envia_Propriedade_Alterada("Ordem_Tabela_Preco_Servico")
+        End Set
+    End Property
+
+    ''' <summary>Reads the service order of the number (its movement with items and order data).</summary>
+    Public Function Acha1_Numero(Numero As Object) As Boolean
+        Dim Texto = CStr(If(Numero, "")).Trim
+        If Texto = "" Then Return False
+        Dim Ordem_Movimento = Contexto_Lista.Set(Of Movimento_Ordem_Servico)().Where(Function(O) O.Numero = Texto).Select(Function(O) O.Ordem_Movimento).FirstOrDefault
+        If Ordem_Movimento = 0 Then Return False
+        Return Acha1(Ordem_Movimento)
+    End Function
+
+    ''' <summary>Closes the order and writes it.</summary>
+    Public Sub Fechar_OS()
+        Controlador_Movimento_Ordem_Servico.Linha.Fechada = "S"
+        Gravar_Linha()
+    End Sub
+
+    ''' <summary>Opens a closed order again and writes it.</summary>
+    Public Sub Reabrir_OS()
+        Controlador_Movimento_Ordem_Servico.Linha.Fechada = "N"
+        Gravar_Linha()
+    End Sub
+
+    ''' <summary>The settings of the service order screens.</summary>
+    Public ReadOnly Property Controlador_Configuracao As Classe_Saida_Tela_Ordem_Servico_Configuracoes
+        Get
+            Return DirectCast(Configuracoes_Movimento, Classe_Saida_Tela_Ordem_Servico_Configuracoes)
+        End Get
+    End Property
+
+    Protected Overrides Function Criar_Configuracoes() As Classe_Configuracoes_Tela_Saida
+        Return New Classe_Saida_Tela_Ordem_Servico_Configuracoes
+    End Function
+
     Public Overrides ReadOnly Property Entrada_Saida_Enum As Tipos_Operacao
         Get
             Return Tipos_Operacao.Saida
