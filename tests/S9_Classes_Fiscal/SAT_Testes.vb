@@ -1,0 +1,37 @@
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports S9_Excecao.Excecoes.Validacao
+Imports Xunit
+
+Public Class SAT_Testes
+
+    <Fact>
+    Public Sub Venda_Para_O_SAT_Tem_Total_E_Documento_Valido()
+        Assert.True(Classe_Movimento_SAT.Documento_Valido("52998224725"))
+        Assert.True(Classe_Movimento_SAT.Documento_Valido("11222333000181"))
+        Assert.False(Classe_Movimento_SAT.Documento_Valido("52998224724"))
+        Assert.False(Classe_Movimento_SAT.Documento_Valido("11111111111"))
+
+        Dim Venda As New Movimento With {.Preco_Final_Somado = 0}
+        Assert.Equal("Valor Total", Assert.Throws(Of Campo_Incorreto)(Sub() Classe_Movimento_SAT.Valida_Movimento_SAT(Venda)).Nome_Campo)
+        Venda.Preco_Final_Somado = 10
+        Venda.NFCE_Cupom_Documento_Cliente = "529.982.247-24"
+        Assert.Equal("CPF/CNPJ do Consumidor", Assert.Throws(Of Campo_Incorreto)(Sub() Classe_Movimento_SAT.Valida_Movimento_SAT(Venda)).Nome_Campo)
+        Venda.NFCE_Cupom_Documento_Cliente = "529.982.247-25"
+        Classe_Movimento_SAT.Valida_Movimento_SAT(Venda)
+    End Sub
+
+    <Fact>
+    Public Sub Troca_Do_Codigo_De_Ativacao_Confere_Os_Codigos()
+        Dim Troca As New Classe_SAT_Trocar_Codigo_Ativacao With {.Codigo_Ativacao = "12345678"}
+        Assert.Equal("Novo Codigo", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Troca.Validar()).Nome_Campo)
+        Troca.Novo_Codigo_Ativacao = "curto"
+        Troca.Confirma_Codigo_Ativacao = "curto"
+        Assert.Equal("Novo Codigo", Assert.Throws(Of Campo_Incorreto)(Sub() Troca.Validar()).Nome_Campo)
+        Troca.Novo_Codigo_Ativacao = "novocodigo1"
+        Assert.Equal("Confirma Codigo", Assert.Throws(Of Campo_Incorreto)(Sub() Troca.Validar()).Nome_Campo)
+        Troca.Confirma_Codigo_Ativacao = "novocodigo1"
+        Troca.Validar()
+    End Sub
+
+End Class
