@@ -37,4 +37,24 @@ Public Class Grupos
         End Set
     End Property
 
+    Private _Codigo As String
+    Public Property Codigo As String
+        Get
+            Return _Codigo
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo, value)
+        End Set
+    End Property
+
+    Private _Nome As String
+    Public Property Nome As String
+        Get
+            Return _Nome
+        End Get
+        Set(value As String)
+            SetProperty(_Nome, value)
+        End Set
+    End Property
+
 End Class

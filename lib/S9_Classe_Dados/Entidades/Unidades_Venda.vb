@@ -26,4 +26,14 @@ Public Class Unidades_Venda
         End Set
     End Property
 
+    Private _Codigo As String
+    Public Property Codigo As String
+        Get
+            Return _Codigo
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo, value)
+        End Set
+    End Property
+
 End Class

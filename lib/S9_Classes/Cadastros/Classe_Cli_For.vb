@@ -237,6 +237,55 @@ Public Class Classe_Cli_For
             Return _Detalhe_Tecnico2
         End Get
     End Property
+    Private _Detalhe_Paises As Detalhes_Sub_Tabela(Of Paises)
+
+    ''' <summary>The country of the row.</summary>
+    Public ReadOnly Property Detalhe_Paises As Detalhes_Sub_Tabela(Of Paises)
+        Get
+            If _Detalhe_Paises Is Nothing Then _Detalhe_Paises = New Detalhes_Sub_Tabela(Of Paises)(Conexao, "Codigo", "Nome", "Ordem")
+            Return _Detalhe_Paises
+        End Get
+    End Property
+
+    Private _Detalhe_Classe_Cli_For As Detalhes_Sub_Tabela(Of Cli_For_Classes)
+
+    ''' <summary>The class (category) of the customer.</summary>
+    Public ReadOnly Property Detalhe_Classe_Cli_For As Detalhes_Sub_Tabela(Of Cli_For_Classes)
+        Get
+            If _Detalhe_Classe_Cli_For Is Nothing Then _Detalhe_Classe_Cli_For = New Detalhes_Sub_Tabela(Of Cli_For_Classes)(Conexao, "Codigo", "Nome", "Ordem")
+            Return _Detalhe_Classe_Cli_For
+        End Get
+    End Property
+
+    Private _Detalhe_Conta_Bancaria As Detalhes_Sub_Tabela(Of Contas_Bancarias)
+
+    ''' <summary>The bank account the row's bills are collected by.</summary>
+    Public ReadOnly Property Detalhe_Conta_Bancaria As Detalhes_Sub_Tabela(Of Contas_Bancarias)
+        Get
+            If _Detalhe_Conta_Bancaria Is Nothing Then _Detalhe_Conta_Bancaria = New Detalhes_Sub_Tabela(Of Contas_Bancarias)(Conexao, "Codigo", "Nome", "Ordem")
+            Return _Detalhe_Conta_Bancaria
+        End Get
+    End Property
+
+    Private _Detalhe_Op_Saida As Detalhes_Sub_Tabela(Of Operacoes)
+
+    ''' <summary>The default exit operation of the row.</summary>
+    Public ReadOnly Property Detalhe_Op_Saida As Detalhes_Sub_Tabela(Of Operacoes)
+        Get
+            If _Detalhe_Op_Saida Is Nothing Then _Detalhe_Op_Saida = New Detalhes_Sub_Tabela(Of Operacoes)(Conexao, "Codigo", "Nome", "Ordem", 0, Function(O) O.Entrada_Saida = "S")
+            Return _Detalhe_Op_Saida
+        End Get
+    End Property
+
+    Private _Detalhe_Op_Entrada As Detalhes_Sub_Tabela(Of Operacoes)
+
+    ''' <summary>The default entry operation of the row.</summary>
+    Public ReadOnly Property Detalhe_Op_Entrada As Detalhes_Sub_Tabela(Of Operacoes)
+        Get
+            If _Detalhe_Op_Entrada Is Nothing Then _Detalhe_Op_Entrada = New Detalhes_Sub_Tabela(Of Operacoes)(Conexao, "Codigo", "Nome", "Ordem", 0, Function(O) O.Entrada_Saida = "E")
+            Return _Detalhe_Op_Entrada
+        End Get
+    End Property
 #End Region
 
 End Class

@@ -175,6 +175,15 @@ Public Class Classe_Funcionarios
             Return _Detalhe_Cli_For
         End Get
     End Property
+    Private _Detalhe_Pais As Detalhes_Sub_Tabela(Of Paises)
+
+    ''' <summary>The country of the employee's address.</summary>
+    Public ReadOnly Property Detalhe_Pais As Detalhes_Sub_Tabela(Of Paises)
+        Get
+            If _Detalhe_Pais Is Nothing Then _Detalhe_Pais = New Detalhes_Sub_Tabela(Of Paises)(Conexao, "Codigo", "Nome", "Ordem")
+            Return _Detalhe_Pais
+        End Get
+    End Property
 #End Region
 
 End Class

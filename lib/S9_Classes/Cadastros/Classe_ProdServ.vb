@@ -1,6 +1,7 @@
 Imports System.Data.Entity
 Imports S9_Ambiente
 Imports S9_Classe_Dados
+Imports S9_Utilitarios_Dados
 
 ''' <summary>
 ''' Controller of the products and services (table Prod_Serv): the register screen's row, the
@@ -113,6 +114,78 @@ Public Class Classe_ProdServ
             Return Contexto.Set(Of Prod_Serv)().AsNoTracking().Where(Condicao).FirstOrDefault(Function(P) P.Ordem <> Ordem_Atual)
         End Using
     End Function
+#End Region
+
+#Region "Detalhes"
+    Private _Detalhe_Classe As Detalhes_Sub_Tabela(Of Classes)
+
+    ''' <summary>The class of the item.</summary>
+    Public ReadOnly Property Detalhe_Classe As Detalhes_Sub_Tabela(Of Classes)
+        Get
+            If _Detalhe_Classe Is Nothing Then _Detalhe_Classe = New Detalhes_Sub_Tabela(Of Classes)(Conexao, "Codigo", "Nome", "Ordem")
+            Return _Detalhe_Classe
+        End Get
+    End Property
+
+    Private _Detalhe_Subclasse As Detalhes_Sub_Tabela(Of Subclasses)
+
+    ''' <summary>The subclass of the item.</summary>
+    Public ReadOnly Property Detalhe_Subclasse As Detalhes_Sub_Tabela(Of Subclasses)
+        Get
+            If _Detalhe_Subclasse Is Nothing Then _Detalhe_Subclasse = New Detalhes_Sub_Tabela(Of Subclasses)(Conexao, "Codigo", "Nome", "Ordem")
+            Return _Detalhe_Subclasse
+        End Get
+    End Property
+
+    Private _Detalhe_Grupo As Detalhes_Sub_Tabela(Of Grupos)
+
+    ''' <summary>The group of the item.</summary>
+    Public ReadOnly Property Detalhe_Grupo As Detalhes_Sub_Tabela(Of Grupos)
+        Get
+            If _Detalhe_Grupo Is Nothing Then _Detalhe_Grupo = New Detalhes_Sub_Tabela(Of Grupos)(Conexao, "Codigo", "Nome", "Ordem")
+            Return _Detalhe_Grupo
+        End Get
+    End Property
+
+    Private _Detalhe_Familia As Detalhes_Sub_Tabela(Of Familias)
+
+    ''' <summary>The family of the item.</summary>
+    Public ReadOnly Property Detalhe_Familia As Detalhes_Sub_Tabela(Of Familias)
+        Get
+            If _Detalhe_Familia Is Nothing Then _Detalhe_Familia = New Detalhes_Sub_Tabela(Of Familias)(Conexao, "Codigo", "Nome", "Ordem")
+            Return _Detalhe_Familia
+        End Get
+    End Property
+
+    Private _Detalhe_Fabricante As Detalhes_Sub_Tabela(Of Fabricantes)
+
+    ''' <summary>The manufacturer of the item.</summary>
+    Public ReadOnly Property Detalhe_Fabricante As Detalhes_Sub_Tabela(Of Fabricantes)
+        Get
+            If _Detalhe_Fabricante Is Nothing Then _Detalhe_Fabricante = New Detalhes_Sub_Tabela(Of Fabricantes)(Conexao, "Codigo", "Nome", "Ordem")
+            Return _Detalhe_Fabricante
+        End Get
+    End Property
+
+    Private _Detalhe_Moeda As Detalhes_Sub_Tabela(Of Moedas)
+
+    ''' <summary>The currency of the item's prices.</summary>
+    Public ReadOnly Property Detalhe_Moeda As Detalhes_Sub_Tabela(Of Moedas)
+        Get
+            If _Detalhe_Moeda Is Nothing Then _Detalhe_Moeda = New Detalhes_Sub_Tabela(Of Moedas)(Conexao, "Codigo", "Nome", "Ordem")
+            Return _Detalhe_Moeda
+        End Get
+    End Property
+
+    Private _Detalhe_Unidade_Venda As Detalhes_Sub_Tabela(Of Unidades_Venda)
+
+    ''' <summary>The unit the item is sold in.</summary>
+    Public ReadOnly Property Detalhe_Unidade_Venda As Detalhes_Sub_Tabela(Of Unidades_Venda)
+        Get
+            If _Detalhe_Unidade_Venda Is Nothing Then _Detalhe_Unidade_Venda = New Detalhes_Sub_Tabela(Of Unidades_Venda)(Conexao, "Codigo", "Nome", "Ordem")
+            Return _Detalhe_Unidade_Venda
+        End Get
+    End Property
 #End Region
 
 End Class
