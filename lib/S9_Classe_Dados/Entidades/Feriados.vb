@@ -36,4 +36,15 @@ Public Class Feriados
         End Set
     End Property
 
+    ''' <summary>The branch the holiday is kept for.</summary>
+    Private _Ordem_Filial As Integer
+    Public Property Ordem_Filial As Integer
+        Get
+            Return _Ordem_Filial
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Filial, value)
+        End Set
+    End Property
+
 End Class

@@ -27,6 +27,21 @@ Public Class Classe_Compromissos
     Public Property Ordem_Grupo_Selecionado As Integer
     Public Property Pesquisa_Grupo_Funcionarios As Boolean
 
+    ''' <summary>With a grouping chosen (not 0), the calendars of its members are shown together.</summary>
+    Public Property Ordem_Agrupamento_Selecionado As Integer
+
+    ''' <summary>The user's groupings of calendars, for the choice.</summary>
+    Public ReadOnly Property Lista_Agrupamentos As New ObservableCollection(Of Compromissos_Agrupamento)
+
+    ''' <summary>Reads the user's groupings of calendars.</summary>
+    Public Sub Preenche_Lista_Agrupamentos()
+        Dim Usuario = Ordem_Usuario_Atual()
+        Lista_Agrupamentos.Clear()
+        For Each Agrupamento In Contexto_Linha.Set(Of Compromissos_Agrupamento)().AsNoTracking().Where(Function(A) A.Ordem_Funcionario = Usuario).OrderBy(Function(A) A.Nome).ToList()
+            Lista_Agrupamentos.Add(Agrupamento)
+        Next
+    End Sub
+
     ''' <summary>The user's choice of whether a new appointment is repeated (the editor clears it).</summary>
     Public Property Repetir As Boolean
 
@@ -70,8 +85,12 @@ Public Class Classe_Compromissos
             Select(Function(G) New With {.Data = G.Key, .Soma = G.Count()}).OrderBy(Function(D) D.Data).ToList()
     End Function
 
-    ''' <summary>The employees whose appointments are shown: the selected one, or the members of the selected group.</summary>
+    ''' <summary>The employees whose appointments are shown: the members of the grouping or group chosen, or the selected one.</summary>
     Private Function Funcionarios_Exibidos() As List(Of Integer)
+        If Ordem_Agrupamento_Selecionado <> 0 Then
+            Dim Agrupamento = Ordem_Agrupamento_Selecionado
+            Return Contexto_Linha.Set(Of Compromissos_Agrupamento_Funcionarios)().Where(Function(F) F.Ordem_Agrupamento = Agrupamento).Select(Function(F) F.Ordem_Funcionario).ToList()
+        End If
         If Pesquisa_Grupo_Funcionarios AndAlso Ordem_Grupo_Selecionado <> 0 Then
             Dim Grupo = Ordem_Grupo_Selecionado
             Dim Lista = Contexto_Linha.Set(Of Grupos_Funcionarios)().Where(Function(G) G.Ordem = Grupo).Select(Function(G) G.Lista_Funcionarios).FirstOrDefault()
