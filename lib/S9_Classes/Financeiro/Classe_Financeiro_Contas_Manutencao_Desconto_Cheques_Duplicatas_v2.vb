@@ -1,0 +1,34 @@
+Imports S9_Ambiente.Enumerador.Financeiro
+
+''' <summary>
+''' The cheques and invoices discounted at a bank (J076): they stay open as discounted until their debtors pay,
+''' with the bank as their discount supplier, and the bank's charges (Valor_Taxa_Reais; Valor_Taxa_Porcentagem is
+''' the same in percent of the titles) become a payable to it.
+''' </summary>
+Public Class Classe_Financeiro_Contas_Manutencao_Desconto_Cheques_Duplicatas_v2
+    Inherits Classe_Financeiro_Contas_Manutencao_Desconto_Custodia_v2
+
+    Public Sub New(Tipo_RecPag As Pagar_Receber, Tela_Origem As Tela_De_Origem)
+        MyBase.New(Tipo_RecPag, Tela_Origem)
+    End Sub
+
+    ''' <summary>
+    ''' Discounts the titles chosen at the bank (Validar_Dados first): they become open discounted accounts of the
+    ''' bank and its charges a payable. True when they were written. Abrir_Modal_Senha is the screen's concern.
+    ''' </summary>
+    Public Overrides Function Receber(clientes_Select As IEnumerable, Optional Abrir_Modal_Senha As Boolean = False) As Task(Of Boolean)
+        Return Enviar_Ao_Banco(clientes_Select, Situacao_Conta.Aberto_Descontado, "Tarifa de desconto de títulos")
+    End Function
+
+    ''' <summary>Clears the discount being typed (bank, account, charges, simulation).</summary>
+    Public Sub Limpar_Propriedades()
+        Detalhe_Cli_For.Inicializar()
+        Detalhe_Conta_Bancaria.Inicializar()
+        Detalhe_Plano_Contas3_Conta_Pagar.Inicializar()
+        Valor_Taxa_Reais = 0
+        Valor_Taxa_Porcentagem = 0
+        Valor_Total = 0
+        Simulador.Limpar_Propriedades()
+    End Sub
+
+End Class

@@ -1,0 +1,76 @@
+Imports S9_Ambiente
+Imports S9_Ambiente.Enumerador.Financeiro
+Imports S9_Classe_Dados
+Imports S9_Excecao.Excecoes.Validacao
+Imports S9_Utilitarios_Dados
+
+''' <summary>
+''' The accounts sent to a bank (the supplier in Detalhe_Cli_For, on the bank account Detalhe_Conta_Bancaria) in
+''' custody or discount: the bank's charges (Valor_Taxa_Reais) become a payable to it on the plan of accounts
+''' Detalhe_Plano_Contas3_Conta_Pagar. Tipo_Acao is the group of accounts worked on (Tipos_De_Conta_Grupo code).
+''' </summary>
+Public Class Classe_Financeiro_Contas_Manutencao_Desconto_Custodia_v2
+    Inherits Classe_Financeiro_Contas_Manutencao_v2
+
+    Public ReadOnly Property Detalhe_Plano_Contas3_Conta_Pagar As New Detalhes_Sub_Tabela(Of Plano_Contas3, Financeiro_Contas)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+    Public Property Tipo_Acao As Integer
+    ''' <summary>The value of the accounts sent.</summary>
+    Public Property Valor_Total As Decimal
+
+    Public Sub New(Tipo_RecPag As Pagar_Receber, Tela_Origem As Tela_De_Origem)
+        MyBase.New(Tipo_RecPag, Tela_Origem)
+    End Sub
+
+    Protected Shared Function Ordem(Detalhe As Detalhes_Sub_Tabela) As Integer
+        Return If(Detalhe.Valor_Salvar Is Nothing OrElse Not IsNumeric(Detalhe.Valor_Salvar), 0, CInt(Detalhe.Valor_Salvar))
+    End Function
+
+    ''' <summary>
+    ''' Raises the exception of the first thing missing: the bank (Fornecedor), its account (Conta Bancária), charges
+    ''' not below zero nor above the value sent (Taxa), the plan of accounts of the charges when there are charges.
+    ''' </summary>
+    Public Sub Validar_Dados()
+        If Ordem(Detalhe_Cli_For) = 0 Then Throw New Campo_Obrigatorio_Branco("Fornecedor")
+        If Ordem(Detalhe_Conta_Bancaria) = 0 Then Throw New Campo_Obrigatorio_Branco("Conta Bancária")
+        If Valor_Taxa_Reais < 0 OrElse (Valor_Total > 0 AndAlso Valor_Taxa_Reais > Valor_Total) Then
+            Throw New Campo_Incorreto("Taxa", "As tarifas devem estar entre zero e o valor das contas.")
+        End If
+        If Valor_Taxa_Reais > 0 AndAlso Ordem(Detalhe_Plano_Contas3_Conta_Pagar) = 0 Then Throw New Campo_Obrigatorio_Branco("Plano de Contas")
+    End Sub
+
+    ''' <summary>
+    ''' Sends the accounts given to the bank: each takes the situation Situacao, the bank as its custody/discount
+    ''' supplier and the bank account; the charges become a payable to the bank due on Data_Quitacao. One save.
+    ''' </summary>
+    Protected Function Enviar_Ao_Banco(Contas As IEnumerable, Situacao As Situacao_Conta, Descricao_Tarifa As String) As Task(Of Boolean)
+        Dim Ordens = Contas.Cast(Of IFinanceiro_Contas)().Select(Function(C) C.Ordem).ToList()
+        Valor_Total = Contas.Cast(Of IFinanceiro_Contas)().Sum(Function(C) C.Valor_Total)
+        Validar_Dados()
+        Dim Fornecedor = Ordem(Detalhe_Cli_For), Conta_Bancaria = Ordem(Detalhe_Conta_Bancaria), Plano = Ordem(Detalhe_Plano_Contas3_Conta_Pagar)
+        Dim Codigo_Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao)
+        Dim Data = If(Data_Quitacao, Date.Today)
+        Return Task.Run(
+            Function()
+                Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+                    Dim Enviadas = Contexto.Set(Of Financeiro_Contas)().Where(Function(C) Ordens.Contains(C.Ordem)).ToList()
+                    If Enviadas.Count = 0 Then Return False
+                    For Each Conta In Enviadas
+                        Conta.Situacao = Codigo_Situacao
+                        Conta.Ordem_Fornecedor_Custodia_Desconto = Fornecedor
+                        Conta.Ordem_Conta_Bancaria = Conta_Bancaria
+                    Next
+                    If Valor_Taxa_Reais > 0 Then
+                        Contexto.Set(Of Financeiro_Contas)().Add(New Financeiro_Contas With {
+                            .Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Pagar), .Tipo = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Carteira),
+                            .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto), .Descricao = If(Descricao_Historico, Descricao_Tarifa),
+                            .Ordem_Cli_For = Fornecedor, .Ordem_Conta_Bancaria = Conta_Bancaria, .Ordem_Plano_Contas3 = Plano,
+                            .Ordem_Filial = Enviadas(0).Ordem_Filial, .Data_Emissao = Data, .Data_Vencimento = Data,
+                            .Valor_Base = Valor_Taxa_Reais, .Valor_Total = Valor_Taxa_Reais, .Tela_Origem = Tela_Origem.ToString()})
+                    End If
+                    Contexto.SaveChanges()
+                End Using
+                Return True
+            End Function)
+    End Function
+
+End Class
