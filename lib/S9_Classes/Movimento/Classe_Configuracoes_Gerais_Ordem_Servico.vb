@@ -1,0 +1,104 @@
+Imports System.Runtime.CompilerServices
+Imports S9_Ambiente
+Imports S9_Classe_Dados
+
+''' <summary>
+''' The general settings of the service orders: the names the eight descriptive details of an order
+''' take (kept under the screen name CONFIGURACOES_GERAIS_OS), the orders' situations and kinds.
+''' Gravar_Linha writes the names.
+''' </summary>
+Public Class Classe_Configuracoes_Gerais_Ordem_Servico
+    Inherits Classe_Configuracoes_Filtros
+
+    Public Sub New()
+        MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID, 0, 0, "CONFIGURACOES_GERAIS_OS", "", True)
+    End Sub
+
+    Public ReadOnly Property Controlador_Situacoes As New Classe_Configuracoes_Gerais_Ordem_Servico_Situacoes
+    Public ReadOnly Property Controlador_Tipos As New Classe_Configuracoes_Gerais_Ordem_Servico_Tipos
+
+    ''' <summary>Writes the names of the details.</summary>
+    Public Overrides Sub Gravar_Linha()
+        Gravar_Lista_Sync()
+    End Sub
+
+    Private Function Ler(Padrao As String, <CallerMemberName> Optional Campo As String = Nothing) As String
+        Return Valor_Campo_Tipado(Campo, Padrao)
+    End Function
+
+    Private Sub Gravar(Valor As String, <CallerMemberName> Optional Campo As String = Nothing)
+        Valor_Campo(Campo) = Valor
+    End Sub
+
+    Public Property NOME_DETALHE1 As String
+        Get
+            Return Ler("Detalhe 1")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property NOME_DETALHE2 As String
+        Get
+            Return Ler("Detalhe 2")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property NOME_DETALHE3 As String
+        Get
+            Return Ler("Detalhe 3")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property NOME_DETALHE4 As String
+        Get
+            Return Ler("Detalhe 4")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property NOME_DETALHE5 As String
+        Get
+            Return Ler("Detalhe 5")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property NOME_DETALHE6 As String
+        Get
+            Return Ler("Detalhe 6")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property NOME_DETALHE7 As String
+        Get
+            Return Ler("Detalhe 7")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    Public Property NOME_DETALHE8 As String
+        Get
+            Return Ler("Detalhe 8")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+End Class
