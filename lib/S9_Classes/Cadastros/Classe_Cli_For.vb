@@ -30,6 +30,16 @@ Public Class Classe_Cli_For
 
     Public ReadOnly Property FoiCriadoPelaClasseBase As Boolean
 
+    Private _Controlador_Permissoes As Classe_Cli_For_Permissoes
+
+    ''' <summary>The permissions of the user on the register (read on first use).</summary>
+    Public ReadOnly Property Controlador_Permissoes As Classe_Cli_For_Permissoes
+        Get
+            If _Controlador_Permissoes Is Nothing Then _Controlador_Permissoes = New Classe_Cli_For_Permissoes(Ambiente.Usuario_Atual.Instancia.Ordem)
+            Return _Controlador_Permissoes
+        End Get
+    End Property
+
     ''' <summary>Whether the searches read the photos of the rows (the full search layout shows them).</summary>
     Public Property Pesquisar_Fotos As Boolean
 

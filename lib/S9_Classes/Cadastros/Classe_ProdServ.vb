@@ -37,6 +37,16 @@ Public Class Classe_ProdServ
         End Get
     End Property
 
+    Private _Controlador_Permissoes As Classe_ProdServ_Permissoes
+
+    ''' <summary>The permissions of the user on the register (read on first use).</summary>
+    Public ReadOnly Property Controlador_Permissoes As Classe_ProdServ_Permissoes
+        Get
+            If _Controlador_Permissoes Is Nothing Then _Controlador_Permissoes = New Classe_ProdServ_Permissoes(Ambiente.Usuario_Atual.Instancia.Ordem)
+            Return _Controlador_Permissoes
+        End Get
+    End Property
+
     ''' <summary>Whether the searches read the photos of the rows (the full search layout shows them).</summary>
     Public Property Pesquisar_Fotos As Boolean
 
