@@ -137,4 +137,18 @@ Public Class Relatorios_Testes
         Assert.Equal({"A", "A", "B", "B", "C"}, Linhas.Select(Function(L) L.Curva))
     End Sub
 
+    <Fact>
+    Public Sub Vendas_Diarias_Varias_Filiais_Soma_Cada_Dia_Na_Coluna_Da_Filial()
+        Dim Vendas = {New Movimento With {.Data = #2026-03-02 10:00#, .Ordem_Filial = 7, .Preco_Final_Somado = 10D},
+                      New Movimento With {.Data = #2026-03-01 11:00#, .Ordem_Filial = 5, .Preco_Final_Somado = 4D},
+                      New Movimento With {.Data = #2026-03-02 18:00#, .Ordem_Filial = 7, .Preco_Final_Somado = 6D},
+                      New Movimento With {.Data = #2026-03-02 09:00#, .Ordem_Filial = 9, .Preco_Final_Somado = 100D}}
+
+        Dim Dias = Classe_Vendas_Diarias_Varias_Filiais_Relatorio.Montar_Dias(Vendas, {5, 7})
+
+        Assert.Equal({#2026-03-01#, #2026-03-02#}, Dias.Select(Function(D) D.Data))
+        Assert.Equal({4D, 0D, 4D}, {Dias(0).Filial_1, Dias(0).Filial_2, Dias(0).Total})
+        Assert.Equal({0D, 16D, 16D}, {Dias(1).Filial_1, Dias(1).Filial_2, Dias(1).Total})
+    End Sub
+
 End Class

@@ -1,9 +1,11 @@
 ''' <summary>
-''' One product of the report of sales across branches: what it sold in each chosen branch
-''' (Filial_1 to Filial_9, in the order of the branch list) and in all of them.
+''' One product (or, in the daily report, one day) of the reports of sales across branches: what
+''' was sold in each chosen branch (Filial_1 to Filial_9, in the order of the branch list) and in
+''' all of them.
 ''' </summary>
 Public Class Linha_Vendas_Varias_Filiais
 
+    Public Property Data As Date
     Public Property Codigo As String
     Public Property Nome As String
     Public Property Filial_1 As Decimal
