@@ -33,6 +33,18 @@ Public Interface IImpressorasFiscais
     ''' <summary>Cancels the open coupon, or the last one closed.</summary>
     Sub Cancela_Cupom()
 
+    ''' <summary>Prints the fiscal memory reading of the dates or of the reductions (Z) given.</summary>
+    Sub Leitura_Memoria_Fiscal(Tipo As Fiscal_Tipo_Imprime_MF, Data_Inicial As Date?, Data_Final As Date?, Reducao_Inicial As Integer, Reducao_Final As Integer)
+
+    ''' <summary>Writes to Caminho the file of the fiscal memory (Arquivo) of the dates or counters (COO) given.</summary>
+    Sub Gerar_Arquivo_Memoria(Arquivo As Fiscal_Tipo_Leitura_MF, Por_Data As Boolean, Data_Inicial As Date?, Data_Final As Date?, Inicial As Integer, Final As Integer, Caminho As String)
+
+    ''' <summary>Writes to Caminho the mirror of the fiscal tape memory (MFD) of the dates given.</summary>
+    Sub Gerar_Espelho_MFD(Data_Inicial As Date, Data_Final As Date, Caminho As String)
+
+    ''' <summary>The printer's own data (state, maker, model, serial number), read from it.</summary>
+    Function Dados_Configuracao() As Dados_Resposta_ECF
+
     ''' <summary>Prints the lines in the management report Indice.</summary>
     Sub Imprime_Gerencial(Indice As Integer, Linhas As IEnumerable(Of String))
 

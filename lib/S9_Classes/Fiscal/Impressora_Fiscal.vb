@@ -82,6 +82,22 @@ Public Class Impressora_Fiscal
         Throw New ImpressoraFiscalException(SEM_IMPRESSORA)
     End Sub
 
+    Public Sub Leitura_Memoria_Fiscal(Tipo As Fiscal_Tipo_Imprime_MF, Data_Inicial As Date?, Data_Final As Date?, Reducao_Inicial As Integer, Reducao_Final As Integer) Implements IImpressorasFiscais.Leitura_Memoria_Fiscal
+        Throw New ImpressoraFiscalException(SEM_IMPRESSORA)
+    End Sub
+
+    Public Sub Gerar_Arquivo_Memoria(Arquivo As Fiscal_Tipo_Leitura_MF, Por_Data As Boolean, Data_Inicial As Date?, Data_Final As Date?, Inicial As Integer, Final As Integer, Caminho As String) Implements IImpressorasFiscais.Gerar_Arquivo_Memoria
+        Throw New ImpressoraFiscalException(SEM_IMPRESSORA)
+    End Sub
+
+    Public Sub Gerar_Espelho_MFD(Data_Inicial As Date, Data_Final As Date, Caminho As String) Implements IImpressorasFiscais.Gerar_Espelho_MFD
+        Throw New ImpressoraFiscalException(SEM_IMPRESSORA)
+    End Sub
+
+    Public Function Dados_Configuracao() As Dados_Resposta_ECF Implements IImpressorasFiscais.Dados_Configuracao
+        Throw New ImpressoraFiscalException(SEM_IMPRESSORA)
+    End Function
+
     Public Sub Imprime_Gerencial(Indice As Integer, Linhas As IEnumerable(Of String)) Implements IImpressorasFiscais.Imprime_Gerencial
         Throw New ImpressoraFiscalException(SEM_IMPRESSORA)
     End Sub
