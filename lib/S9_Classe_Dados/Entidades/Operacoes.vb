@@ -556,4 +556,14 @@ Public Class Operacoes
         End Set
     End Property
 
+    Private _Descricao As String
+    Public Property Descricao As String
+        Get
+            Return _Descricao
+        End Get
+        Set(value As String)
+            SetProperty(_Descricao, value)
+        End Set
+    End Property
+
 End Class

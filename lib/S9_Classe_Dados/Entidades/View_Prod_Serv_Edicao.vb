@@ -36,4 +36,24 @@ Public Class View_Prod_Serv_Edicao
         End Set
     End Property
 
+    Private _Nome As String
+    Public Property Nome As String
+        Get
+            Return _Nome
+        End Get
+        Set(value As String)
+            SetProperty(_Nome, value)
+        End Set
+    End Property
+
+    Private _Codigo_Edicao_Completo As String
+    Public Property Codigo_Edicao_Completo As String
+        Get
+            Return _Codigo_Edicao_Completo
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_Edicao_Completo, value)
+        End Set
+    End Property
+
 End Class
