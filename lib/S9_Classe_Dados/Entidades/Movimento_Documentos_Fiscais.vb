@@ -147,4 +147,14 @@ Public Class Movimento_Documentos_Fiscais
         End Set
     End Property
 
+    Private _SubSerie As String
+    Public Property SubSerie As String
+        Get
+            Return _SubSerie
+        End Get
+        Set(value As String)
+            SetProperty(_SubSerie, value)
+        End Set
+    End Property
+
 End Class

@@ -335,6 +335,7 @@ Public MustInherit Class Classe_Movimento
             End If
             Controlador_Itens.Preparar_Gravacao(Contexto_Linha, Linha.Ordem)
             MyBase.Gravar_Linha()
+            If _Controlador_Documentos_Fiscais IsNot Nothing Then _Controlador_Documentos_Fiscais.Gravar_Nota_Consumidor(Linha.Ordem)
             Movimento_Alterado = False
         Catch ex As Exception
             RaiseEvent Gravacao_Concluida(ex)

@@ -12,6 +12,36 @@ Public Class Classe_Movimento_Documentos_Fiscais
         MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
     End Sub
 
+    ''' <summary>The model of the consumer sale note filled by hand (model 02).</summary>
+    Public Const Modelo_Nota_Consumidor As String = "02"
+
+    ''' <summary>The consumer sale note of the movement, being filled by the screen (Inicializa_Nota_Consumidor).</summary>
+    Public Property Nota_Consumidor As Movimento_Documentos_Fiscais
+
+    ''' <summary>
+    ''' Starts the consumer sale note of the movement: the one it already has, or a new one of model
+    ''' 02 with no series, number or date yet. Gravar_Nota_Consumidor writes it with the movement.
+    ''' </summary>
+    Public Sub Inicializa_Nota_Consumidor()
+        Nota_Consumidor = If(Resumo_Documento(Modelo_Nota_Consumidor), New Movimento_Documentos_Fiscais With {.Modelo = Modelo_Nota_Consumidor})
+        Envia_Propriedade_Alterada("Nota_Consumidor")
+    End Sub
+
+    ''' <summary>Writes the consumer sale note, once it has a number, tied to the movement.</summary>
+    Public Sub Gravar_Nota_Consumidor(Ordem_Movimento As Integer)
+        If Nota_Consumidor Is Nothing OrElse String.IsNullOrWhiteSpace(Nota_Consumidor.Numero) Then Exit Sub
+        Nota_Consumidor.Ordem_Movimento = Ordem_Movimento
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            If Nota_Consumidor.Ordem = 0 Then
+                Contexto.Set(Of Movimento_Documentos_Fiscais)().Add(Nota_Consumidor)
+            Else
+                Contexto.Set(Of Movimento_Documentos_Fiscais)().Attach(Nota_Consumidor)
+                Contexto.Entry(Nota_Consumidor).State = Entity.EntityState.Modified
+            End If
+            Contexto.SaveChanges()
+        End Using
+    End Sub
+
     ''' <summary>Reads the documents of the movement into Lista.</summary>
     Public Overloads Sub Pesquisar(Ordem_Movimento As Integer)
         Executa_Pesquisa(Contexto_Lista.Set(Of Movimento_Documentos_Fiscais)().
