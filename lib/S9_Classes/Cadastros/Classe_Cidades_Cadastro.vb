@@ -56,6 +56,48 @@ Public Class Classe_Cidades_Cadastro
         End Using
     End Function
 
+    Private _Codigo_Cidade_IBGE As Long
+    Private _Ordem_Cidade As Integer
+
+    ''' <summary>The IBGE code of the city VerificaCodigoIBGE found (0: none).</summary>
+    Public Property Codigo_Cidade_IBGE As Long
+        Get
+            Return _Codigo_Cidade_IBGE
+        End Get
+        Set(value As Long)
+            SetProperty(_Codigo_Cidade_IBGE, value)
+        End Set
+    End Property
+
+    ''' <summary>The key of the city VerificaCodigoIBGE found (0: none).</summary>
+    Public Property Ordem_Cidade As Integer
+        Get
+            Return _Ordem_Cidade
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Cidade, value)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Looks up the registered city of that name and state (an address of a register) and keeps its
+    ''' key and IBGE code in Ordem_Cidade and Codigo_Cidade_IBGE (0 when it is not registered or has no code).
+    ''' </summary>
+    Public Sub VerificaCodigoIBGE(Cidade As String, UF As String)
+        Cidade = If(Cidade, "").Trim()
+        UF = If(UF, "").Trim()
+        Dim Encontrada As Cidades = Nothing
+        If Cidade <> "" AndAlso UF <> "" Then
+            Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+                Encontrada = Contexto.Set(Of Cidades)().AsNoTracking().FirstOrDefault(Function(C) C.Cidade = Cidade AndAlso C.UF = UF)
+            End Using
+        End If
+        Dim Codigo As Long
+        If Encontrada IsNot Nothing Then Long.TryParse(Encontrada.Cod_Ibge, Codigo)
+        Ordem_Cidade = If(Encontrada Is Nothing, 0, Encontrada.Ordem)
+        Codigo_Cidade_IBGE = Codigo
+    End Sub
+
     ''' <summary>
     ''' Checks the row before it is written: city, state and IBGE code filled (Campo_Obrigatorio_Branco
     ''' named "Cidade", "Estado", "Código do IBGE"); the code of seven digits (Campo_Incorreto

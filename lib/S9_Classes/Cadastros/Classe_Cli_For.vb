@@ -40,6 +40,34 @@ Public Class Classe_Cli_For
         End Get
     End Property
 
+    Private _Controlador_Cidade_Cadastrais As Classe_Cidades_Cadastro
+    Private _Controlador_Cidade_Entrega As Classe_Cidades_Cadastro
+    Private _Controlador_Cidade_Cobranca As Classe_Cidades_Cadastro
+
+    ''' <summary>The city of the row's main address (VerificaCodigoIBGE gives its key and IBGE code).</summary>
+    Public ReadOnly Property Controlador_Cidade_Cadastrais As Classe_Cidades_Cadastro
+        Get
+            If _Controlador_Cidade_Cadastrais Is Nothing Then _Controlador_Cidade_Cadastrais = New Classe_Cidades_Cadastro
+            Return _Controlador_Cidade_Cadastrais
+        End Get
+    End Property
+
+    ''' <summary>The city of the row's delivery address.</summary>
+    Public ReadOnly Property Controlador_Cidade_Entrega As Classe_Cidades_Cadastro
+        Get
+            If _Controlador_Cidade_Entrega Is Nothing Then _Controlador_Cidade_Entrega = New Classe_Cidades_Cadastro
+            Return _Controlador_Cidade_Entrega
+        End Get
+    End Property
+
+    ''' <summary>The city of the row's billing address.</summary>
+    Public ReadOnly Property Controlador_Cidade_Cobranca As Classe_Cidades_Cadastro
+        Get
+            If _Controlador_Cidade_Cobranca Is Nothing Then _Controlador_Cidade_Cobranca = New Classe_Cidades_Cadastro
+            Return _Controlador_Cidade_Cobranca
+        End Get
+    End Property
+
     ''' <summary>Whether the searches read the photos of the rows (the full search layout shows them).</summary>
     Public Property Pesquisar_Fotos As Boolean
 
