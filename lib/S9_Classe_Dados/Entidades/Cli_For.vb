@@ -587,4 +587,44 @@ Public Class Cli_For
         End Set
     End Property
 
+    Private _Status_SPC As Integer
+    Public Property Status_SPC As Integer
+        Get
+            Return _Status_SPC
+        End Get
+        Set(value As Integer)
+            SetProperty(_Status_SPC, value)
+        End Set
+    End Property
+
+    Private _Ultima_Alteracao As Date?
+    Public Property Ultima_Alteracao As Date?
+        Get
+            Return _Ultima_Alteracao
+        End Get
+        Set(value As Date?)
+            SetProperty(_Ultima_Alteracao, value)
+        End Set
+    End Property
+
+    Private _Optante_Simples_Nacional As Boolean
+    Public Property Optante_Simples_Nacional As Boolean
+        Get
+            Return _Optante_Simples_Nacional
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Optante_Simples_Nacional, value)
+        End Set
+    End Property
+
+    Private _Ficha_Credito_Pendente As Boolean
+    Public Property Ficha_Credito_Pendente As Boolean
+        Get
+            Return _Ficha_Credito_Pendente
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Ficha_Credito_Pendente, value)
+        End Set
+    End Property
+
 End Class

@@ -36,4 +36,14 @@ Public Class Contas_Bancarias
         End Set
     End Property
 
+    Private _Ordem_Filial As Integer
+    Public Property Ordem_Filial As Integer
+        Get
+            Return _Ordem_Filial
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Filial, value)
+        End Set
+    End Property
+
 End Class

@@ -156,4 +156,84 @@ Public Class Funcionarios
         End Set
     End Property
 
+    Private _Desconto_Maximo_Serv As Decimal
+    Public Property Desconto_Maximo_Serv As Decimal
+        Get
+            Return _Desconto_Maximo_Serv
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Desconto_Maximo_Serv, value)
+        End Set
+    End Property
+
+    Private _Desconto_Maximo As Decimal
+    Public Property Desconto_Maximo As Decimal
+        Get
+            Return _Desconto_Maximo
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Desconto_Maximo, value)
+        End Set
+    End Property
+
+    Private _CPF As String
+    Public Property CPF As String
+        Get
+            Return _CPF
+        End Get
+        Set(value As String)
+            SetProperty(_CPF, value)
+        End Set
+    End Property
+
+    Private _Permitir_Logar_Caixa_Padrao As Boolean
+    Public Property Permitir_Logar_Caixa_Padrao As Boolean
+        Get
+            Return _Permitir_Logar_Caixa_Padrao
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Permitir_Logar_Caixa_Padrao, value)
+        End Set
+    End Property
+
+    Private _Ordem_Cli_For As Integer
+    Public Property Ordem_Cli_For As Integer
+        Get
+            Return _Ordem_Cli_For
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Cli_For, value)
+        End Set
+    End Property
+
+    Private _Operacoes_Limitadas As Boolean
+    Public Property Operacoes_Limitadas As Boolean
+        Get
+            Return _Operacoes_Limitadas
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Operacoes_Limitadas, value)
+        End Set
+    End Property
+
+    Private _Liberado As Boolean
+    Public Property Liberado As Boolean
+        Get
+            Return _Liberado
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Liberado, value)
+        End Set
+    End Property
+
+    Private _CEP As String
+    Public Property CEP As String
+        Get
+            Return _CEP
+        End Get
+        Set(value As String)
+            SetProperty(_CEP, value)
+        End Set
+    End Property
+
 End Class

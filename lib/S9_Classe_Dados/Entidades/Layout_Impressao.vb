@@ -156,4 +156,14 @@ Public Class Layout_Impressao
         End Set
     End Property
 
+    Private _CODIGO_MODELO As Integer
+    Public Property CODIGO_MODELO As Integer
+        Get
+            Return _CODIGO_MODELO
+        End Get
+        Set(value As Integer)
+            SetProperty(_CODIGO_MODELO, value)
+        End Set
+    End Property
+
 End Class

@@ -36,4 +36,14 @@ Public Class Moedas
         End Set
     End Property
 
+    Private _Simbolo As String
+    Public Property Simbolo As String
+        Get
+            Return _Simbolo
+        End Get
+        Set(value As String)
+            SetProperty(_Simbolo, value)
+        End Set
+    End Property
+
 End Class

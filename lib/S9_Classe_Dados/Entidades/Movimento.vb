@@ -917,4 +917,44 @@ Public Class Movimento
         End Set
     End Property
 
+    Private _Situacao_Expedicao As String
+    Public Property Situacao_Expedicao As String
+        Get
+            Return _Situacao_Expedicao
+        End Get
+        Set(value As String)
+            SetProperty(_Situacao_Expedicao, value)
+        End Set
+    End Property
+
+    Private _Status_Boleto As Boolean
+    Public Property Status_Boleto As Boolean
+        Get
+            Return _Status_Boleto
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Status_Boleto, value)
+        End Set
+    End Property
+
+    Private _Situacao_VEF As String
+    Public Property Situacao_VEF As String
+        Get
+            Return _Situacao_VEF
+        End Get
+        Set(value As String)
+            SetProperty(_Situacao_VEF, value)
+        End Set
+    End Property
+
+    Private _Arquivo_XML_Importado As String
+    Public Property Arquivo_XML_Importado As String
+        Get
+            Return _Arquivo_XML_Importado
+        End Get
+        Set(value As String)
+            SetProperty(_Arquivo_XML_Importado, value)
+        End Set
+    End Property
+
 End Class

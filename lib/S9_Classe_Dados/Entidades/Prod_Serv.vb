@@ -86,4 +86,194 @@ Public Class Prod_Serv
         End Set
     End Property
 
+    Private _Vendido_Por_Peso As Boolean
+    Public Property Vendido_Por_Peso As Boolean
+        Get
+            Return _Vendido_Por_Peso
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Vendido_Por_Peso, value)
+        End Set
+    End Property
+
+    Private _Texto_Saida As String
+    Public Property Texto_Saida As String
+        Get
+            Return _Texto_Saida
+        End Get
+        Set(value As String)
+            SetProperty(_Texto_Saida, value)
+        End Set
+    End Property
+
+    Private _Preco_Faixa_Qtde As Boolean
+    Public Property Preco_Faixa_Qtde As Boolean
+        Get
+            Return _Preco_Faixa_Qtde
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Preco_Faixa_Qtde, value)
+        End Set
+    End Property
+
+    Private _Limita_Desconto As Boolean
+    Public Property Limita_Desconto As Boolean
+        Get
+            Return _Limita_Desconto
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Limita_Desconto, value)
+        End Set
+    End Property
+
+    Private _Desconto_Maximo As Decimal
+    Public Property Desconto_Maximo As Decimal
+        Get
+            Return _Desconto_Maximo
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Desconto_Maximo, value)
+        End Set
+    End Property
+
+    Private _Desconto As Decimal
+    Public Property Desconto As Decimal
+        Get
+            Return _Desconto
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Desconto, value)
+        End Set
+    End Property
+
+    Private _Comissao_Sobrepoe_Tipo_Calc As String
+    Public Property Comissao_Sobrepoe_Tipo_Calc As String
+        Get
+            Return _Comissao_Sobrepoe_Tipo_Calc
+        End Get
+        Set(value As String)
+            SetProperty(_Comissao_Sobrepoe_Tipo_Calc, value)
+        End Set
+    End Property
+
+    Private _Uso_Interno As Boolean
+    Public Property Uso_Interno As Boolean
+        Get
+            Return _Uso_Interno
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Uso_Interno, value)
+        End Set
+    End Property
+
+    Private _Permite_Complemento As Boolean
+    Public Property Permite_Complemento As Boolean
+        Get
+            Return _Permite_Complemento
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Permite_Complemento, value)
+        End Set
+    End Property
+
+    Private _Ordem_Unidade_Venda As Integer
+    Public Property Ordem_Unidade_Venda As Integer
+        Get
+            Return _Ordem_Unidade_Venda
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Unidade_Venda, value)
+        End Set
+    End Property
+
+    Private _Nao_Incluir_Tabela As Boolean
+    Public Property Nao_Incluir_Tabela As Boolean
+        Get
+            Return _Nao_Incluir_Tabela
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Nao_Incluir_Tabela, value)
+        End Set
+    End Property
+
+    Private _Nao_Imprimir_Etiqueta As Boolean
+    Public Property Nao_Imprimir_Etiqueta As Boolean
+        Get
+            Return _Nao_Imprimir_Etiqueta
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Nao_Imprimir_Etiqueta, value)
+        End Set
+    End Property
+
+    Private _Ind_Produto_Composto As Boolean
+    Public Property Ind_Produto_Composto As Boolean
+        Get
+            Return _Ind_Produto_Composto
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Ind_Produto_Composto, value)
+        End Set
+    End Property
+
+    Private _Inativo As Boolean
+    Public Property Inativo As Boolean
+        Get
+            Return _Inativo
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Inativo, value)
+        End Set
+    End Property
+
+    Private _Gerar_FCI_Externo As Boolean
+    Public Property Gerar_FCI_Externo As Boolean
+        Get
+            Return _Gerar_FCI_Externo
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Gerar_FCI_Externo, value)
+        End Set
+    End Property
+
+    Private _Fracionar_Permitido As Boolean
+    Public Property Fracionar_Permitido As Boolean
+        Get
+            Return _Fracionar_Permitido
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Fracionar_Permitido, value)
+        End Set
+    End Property
+
+    Private _FCI_Gerar_Calcular As Boolean
+    Public Property FCI_Gerar_Calcular As Boolean
+        Get
+            Return _FCI_Gerar_Calcular
+        End Get
+        Set(value As Boolean)
+            SetProperty(_FCI_Gerar_Calcular, value)
+        End Set
+    End Property
+
+    Private _Codigo_Ordenacao As String
+    Public Property Codigo_Ordenacao As String
+        Get
+            Return _Codigo_Ordenacao
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_Ordenacao, value)
+        End Set
+    End Property
+
+    Private _Bloqueado_Venda As Boolean
+    Public Property Bloqueado_Venda As Boolean
+        Get
+            Return _Bloqueado_Venda
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Bloqueado_Venda, value)
+        End Set
+    End Property
+
 End Class

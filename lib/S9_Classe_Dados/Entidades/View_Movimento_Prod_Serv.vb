@@ -459,4 +459,314 @@ Public Class View_Movimento_Prod_Serv
         End Set
     End Property
 
+    Private _ICMS_Normal_Valor As Decimal
+    Public Property ICMS_Normal_Valor As Decimal
+        Get
+            Return _ICMS_Normal_Valor
+        End Get
+        Set(value As Decimal)
+            SetProperty(_ICMS_Normal_Valor, value)
+        End Set
+    End Property
+
+    Private _ICMS_Diferido_Valor_Operacao As Decimal
+    Public Property ICMS_Diferido_Valor_Operacao As Decimal
+        Get
+            Return _ICMS_Diferido_Valor_Operacao
+        End Get
+        Set(value As Decimal)
+            SetProperty(_ICMS_Diferido_Valor_Operacao, value)
+        End Set
+    End Property
+
+    Private _Quantidade_Falta_Lote As Decimal
+    Public Property Quantidade_Falta_Lote As Decimal
+        Get
+            Return _Quantidade_Falta_Lote
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Quantidade_Falta_Lote, value)
+        End Set
+    End Property
+
+    Private _ICMS_CST_CSOSN As String
+    Public Property ICMS_CST_CSOSN As String
+        Get
+            Return _ICMS_CST_CSOSN
+        End Get
+        Set(value As String)
+            SetProperty(_ICMS_CST_CSOSN, value)
+        End Set
+    End Property
+
+    Private _CFOP_NF As String
+    Public Property CFOP_NF As String
+        Get
+            Return _CFOP_NF
+        End Get
+        Set(value As String)
+            SetProperty(_CFOP_NF, value)
+        End Set
+    End Property
+
+    Private _Servico_Concluido As Boolean
+    Public Property Servico_Concluido As Boolean
+        Get
+            Return _Servico_Concluido
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Servico_Concluido, value)
+        End Set
+    End Property
+
+    Private _Saldo As Decimal
+    Public Property Saldo As Decimal
+        Get
+            Return _Saldo
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Saldo, value)
+        End Set
+    End Property
+
+    Private _Preco_Final_Sem_Frete As Decimal
+    Public Property Preco_Final_Sem_Frete As Decimal
+        Get
+            Return _Preco_Final_Sem_Frete
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Preco_Final_Sem_Frete, value)
+        End Set
+    End Property
+
+    Private _Percentual_Devolvido As Decimal
+    Public Property Percentual_Devolvido As Decimal
+        Get
+            Return _Percentual_Devolvido
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Percentual_Devolvido, value)
+        End Set
+    End Property
+
+    Private _PIS_COFINS_CST As String
+    Public Property PIS_COFINS_CST As String
+        Get
+            Return _PIS_COFINS_CST
+        End Get
+        Set(value As String)
+            SetProperty(_PIS_COFINS_CST, value)
+        End Set
+    End Property
+
+    Private _Origem_Mercadoria As Integer
+    Public Property Origem_Mercadoria As Integer
+        Get
+            Return _Origem_Mercadoria
+        End Get
+        Set(value As Integer)
+            SetProperty(_Origem_Mercadoria, value)
+        End Set
+    End Property
+
+    Private _Ordem_Tamanho As Integer
+    Public Property Ordem_Tamanho As Integer
+        Get
+            Return _Ordem_Tamanho
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Tamanho, value)
+        End Set
+    End Property
+
+    Private _Ordem_Edicao As Integer
+    Public Property Ordem_Edicao As Integer
+        Get
+            Return _Ordem_Edicao
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Edicao, value)
+        End Set
+    End Property
+
+    Private _Ordem_Cor As Integer
+    Public Property Ordem_Cor As Integer
+        Get
+            Return _Ordem_Cor
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Cor, value)
+        End Set
+    End Property
+
+    Private _Ordem_Detalhe_Vendedor1 As Integer
+    Public Property Ordem_Detalhe_Vendedor1 As Integer
+        Get
+            Return _Ordem_Detalhe_Vendedor1
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Detalhe_Vendedor1, value)
+        End Set
+    End Property
+
+    Private _Ordem_Detalhe_Vendedor2 As Integer
+    Public Property Ordem_Detalhe_Vendedor2 As Integer
+        Get
+            Return _Ordem_Detalhe_Vendedor2
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Detalhe_Vendedor2, value)
+        End Set
+    End Property
+
+    Private _Numero_RECOPI As String
+    Public Property Numero_RECOPI As String
+        Get
+            Return _Numero_RECOPI
+        End Get
+        Set(value As String)
+            SetProperty(_Numero_RECOPI, value)
+        End Set
+    End Property
+
+    Private _Nome_Tabela_Preco As String
+    Public Property Nome_Tabela_Preco As String
+        Get
+            Return _Nome_Tabela_Preco
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Tabela_Preco, value)
+        End Set
+    End Property
+
+    Private _IPI_Valor_Devolvido As Decimal
+    Public Property IPI_Valor_Devolvido As Decimal
+        Get
+            Return _IPI_Valor_Devolvido
+        End Get
+        Set(value As Decimal)
+            SetProperty(_IPI_Valor_Devolvido, value)
+        End Set
+    End Property
+
+    Private _IPI_CST As String
+    Public Property IPI_CST As String
+        Get
+            Return _IPI_CST
+        End Get
+        Set(value As String)
+            SetProperty(_IPI_CST, value)
+        End Set
+    End Property
+
+    Private _ICMS_Normal_Percentual As Decimal
+    Public Property ICMS_Normal_Percentual As Decimal
+        Get
+            Return _ICMS_Normal_Percentual
+        End Get
+        Set(value As Decimal)
+            SetProperty(_ICMS_Normal_Percentual, value)
+        End Set
+    End Property
+
+    Private _ICMS_Normal_Base As Decimal
+    Public Property ICMS_Normal_Base As Decimal
+        Get
+            Return _ICMS_Normal_Base
+        End Get
+        Set(value As Decimal)
+            SetProperty(_ICMS_Normal_Base, value)
+        End Set
+    End Property
+
+    Private _ICMS_Diferido_Valor_Diferimento As Decimal
+    Public Property ICMS_Diferido_Valor_Diferimento As Decimal
+        Get
+            Return _ICMS_Diferido_Valor_Diferimento
+        End Get
+        Set(value As Decimal)
+            SetProperty(_ICMS_Diferido_Valor_Diferimento, value)
+        End Set
+    End Property
+
+    Private _ICMS_Diferido_Percentual As Decimal
+    Public Property ICMS_Diferido_Percentual As Decimal
+        Get
+            Return _ICMS_Diferido_Percentual
+        End Get
+        Set(value As Decimal)
+            SetProperty(_ICMS_Diferido_Percentual, value)
+        End Set
+    End Property
+
+    Private _ICMS_Diferido_Normal_Valor As Decimal
+    Public Property ICMS_Diferido_Normal_Valor As Decimal
+        Get
+            Return _ICMS_Diferido_Normal_Valor
+        End Get
+        Set(value As Decimal)
+            SetProperty(_ICMS_Diferido_Normal_Valor, value)
+        End Set
+    End Property
+
+    Private _ICMS_Diferido_Normal_Percentual As Decimal
+    Public Property ICMS_Diferido_Normal_Percentual As Decimal
+        Get
+            Return _ICMS_Diferido_Normal_Percentual
+        End Get
+        Set(value As Decimal)
+            SetProperty(_ICMS_Diferido_Normal_Percentual, value)
+        End Set
+    End Property
+
+    Private _ICMS_Diferido_Base As Decimal
+    Public Property ICMS_Diferido_Base As Decimal
+        Get
+            Return _ICMS_Diferido_Base
+        End Get
+        Set(value As Decimal)
+            SetProperty(_ICMS_Diferido_Base, value)
+        End Set
+    End Property
+
+    Private _FCI_Gerar_Calcular As Boolean
+    Public Property FCI_Gerar_Calcular As Boolean
+        Get
+            Return _FCI_Gerar_Calcular
+        End Get
+        Set(value As Boolean)
+            SetProperty(_FCI_Gerar_Calcular, value)
+        End Set
+    End Property
+
+    Private _FCI As String
+    Public Property FCI As String
+        Get
+            Return _FCI
+        End Get
+        Set(value As String)
+            SetProperty(_FCI, value)
+        End Set
+    End Property
+
+    Private _Excluido_Pelo_Shop As Boolean
+    Public Property Excluido_Pelo_Shop As Boolean
+        Get
+            Return _Excluido_Pelo_Shop
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Excluido_Pelo_Shop, value)
+        End Set
+    End Property
+
+    Private _Estoque_Efetivado_OS As Boolean
+    Public Property Estoque_Efetivado_OS As Boolean
+        Get
+            Return _Estoque_Efetivado_OS
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Estoque_Efetivado_OS, value)
+        End Set
+    End Property
+
 End Class

@@ -226,4 +226,14 @@ Public Class View_Movimento_Resumo_NFe
         End Set
     End Property
 
+    Private _Denegado_Cancelado As String
+    Public Property Denegado_Cancelado As String
+        Get
+            Return _Denegado_Cancelado
+        End Get
+        Set(value As String)
+            SetProperty(_Denegado_Cancelado, value)
+        End Set
+    End Property
+
 End Class
