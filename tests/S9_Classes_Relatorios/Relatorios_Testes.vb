@@ -151,4 +151,20 @@ Public Class Relatorios_Testes
         Assert.Equal({0D, 16D, 16D}, {Dias(1).Filial_1, Dias(1).Filial_2, Dias(1).Total})
     End Sub
 
+    <Fact>
+    Public Sub Vendas_Por_Area_Separa_Os_Clientes_Por_Cidade_E_Filtra_A_Cidade_Escolhida()
+        Dim Clientes As New Dictionary(Of Integer, Cli_For) From {
+            {1, New Cli_For With {.Ordem = 1, .Nome = "Ana", .Cidade = "Santos"}}, {2, New Cli_For With {.Ordem = 2, .Nome = "Bia", .Cidade = "Campinas"}},
+            {3, New Cli_For With {.Ordem = 3, .Nome = "Caio", .Cidade = "Santos"}}}
+        Dim Vendas = {New Movimento With {.Ordem_Cli_For = 1, .Preco_Final_Somado = 5D}, New Movimento With {.Ordem_Cli_For = 2, .Preco_Final_Somado = 50D},
+                      New Movimento With {.Ordem_Cli_For = 3, .Preco_Final_Somado = 20D}}
+        Dim Area As New Classe_Vendas_Por_Area_Relatorio
+
+        Assert.Equal({"Campinas", "Santos", "Santos"}, Area.Por_Area(Vendas, Clientes).Select(Function(L) L.Cidade))
+        Assert.Equal({"Bia", "Caio", "Ana"}, Area.Por_Area(Vendas, Clientes).Select(Function(L) L.Nome))
+
+        Area.Cidade = "santos"
+        Assert.Equal({"Caio", "Ana"}, Area.Por_Area(Vendas, Clientes).Select(Function(L) L.Nome))
+    End Sub
+
 End Class

@@ -130,6 +130,11 @@ Public Class Classe_Vendas_Por_Cliente_Relatorio
         Return Linhas
     End Function
 
+    ''' <summary>The lines of the report from the sales read and their customers.</summary>
+    Protected Overridable Function Totalizar(Clientes As Dictionary(Of Integer, Cli_For)) As List(Of Linha_Vendas_Cliente)
+        Return Totalizar_Por_Cliente(Vendas, Clientes)
+    End Function
+
     ''' <summary>Reads the sales of the filters by customer; Pesquisa_Concluida follows (with the error, if any).</summary>
     Public Sub Pesquisa_Vendas_Cliente()
         Validar()
@@ -137,7 +142,7 @@ Public Class Classe_Vendas_Por_Cliente_Relatorio
         Try
             Dim Clientes As Dictionary(Of Integer, Cli_For) = Nothing
             Ler_Vendas(Clientes)
-            Linhas = Totalizar_Por_Cliente(Vendas, Clientes)
+            Linhas = Totalizar(Clientes)
         Catch ex As Exception
             Erro = ex
         End Try
@@ -161,7 +166,7 @@ Public Class Classe_Vendas_Por_Cliente_Relatorio
     End Function
 
     ''' <summary>Opens the report of the last search.</summary>
-    Public Sub Abrir_Relatorio()
+    Public Overridable Sub Abrir_Relatorio()
         If Tipo_Relatorio = Tipos_Relatorio.Analitico Then
             Dim Posicao As New Dictionary(Of Integer, Integer)
             For i = 0 To Linhas.Count - 1

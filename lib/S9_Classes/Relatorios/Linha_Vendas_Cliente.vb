@@ -5,6 +5,7 @@
 Public Class Linha_Vendas_Cliente
 
     Public Property Ordem_Cli_For As Integer
+    Public Property Cidade As String
     Public Property Codigo As String
     Public Property Nome As String
     Public Property Quantidade As Integer
