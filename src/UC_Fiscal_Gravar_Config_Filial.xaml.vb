@@ -13,7 +13,6 @@ Imports S9_Recursos
 Imports S9_Classes.Classe_Fiscal_Grava_Config_Filial_Base
 Imports S9_DirtyChecker
 
-<SmartAssembly.Attributes.DoNotObfuscate>
 Public Class UC_Fiscal_Gravar_Config_Filial
 
 	Inherits JaltaRioTela_Acoplavel

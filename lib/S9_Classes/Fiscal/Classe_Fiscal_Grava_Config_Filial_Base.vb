@@ -19,8 +19,33 @@ Public MustInherit Class Classe_Fiscal_Grava_Config_Filial_Base
     ''' <summary>The branch of the installation.</summary>
     Public ReadOnly Property Detalhe_Filial As Detalhes_Sub_Tabela(Of Filiais)
         Get
-            If _Detalhe_Filial Is Nothing Then _Detalhe_Filial = New Detalhes_Sub_Tabela(Of Filiais)(S9DbContext.Conexao, "Codigo", "Nome", "Ordem")
+            If _Detalhe_Filial Is Nothing Then
+                _Detalhe_Filial = New Detalhes_Sub_Tabela(Of Filiais)(S9DbContext.Conexao, "Codigo", "Nome", "Ordem")
+                AddHandler _Detalhe_Filial.Valor_SalvarChanged, Sub()
+                                                                    Envia_Propriedade_Alterada("Pega_Codigo_String")
+                                                                    Envia_Propriedade_Alterada("Filial_Nome")
+                                                                End Sub
+            End If
             Return _Detalhe_Filial
+        End Get
+    End Property
+
+    ''' <summary>The code of the branch as typed (the branch field of the screen).</summary>
+    Public Property Pega_Codigo_String As String
+        Get
+            Return If(Detalhe_Filial.Valor_Chave Is Nothing, "", Detalhe_Filial.Valor_Chave.ToString())
+        End Get
+        Set(value As String)
+            Detalhe_Filial.Valor_Chave = value
+            Envia_Propriedade_Alterada("Pega_Codigo_String")
+            Envia_Propriedade_Alterada("Filial_Nome")
+        End Set
+    End Property
+
+    ''' <summary>The name of the branch chosen.</summary>
+    Public ReadOnly Property Filial_Nome As String
+        Get
+            Return If(Detalhe_Filial.Valor_Detalhe Is Nothing, "", Detalhe_Filial.Valor_Detalhe.ToString())
         End Get
     End Property
 
