@@ -155,6 +155,31 @@ Public Class Classe_Saida_Tela_Ordem_Servico
         Gravar_Linha()
     End Sub
 
+    ''' <summary>The customer's key; setting it makes him the order's customer.</summary>
+    Public Property Ordem_Cli_For As Integer
+        Get
+            Return If(Linha Is Nothing, 0, Linha.Ordem_Cli_For)
+        End Get
+        Set(value As Integer)
+            If Linha IsNot Nothing Then Linha.Ordem_Cli_For = value
+            Envia_Propriedade_Alterada("Ordem_Cli_For")
+        End Set
+    End Property
+
+    Public Property Codigo_Cli_For As Long
+
+    Public Property Nome_Cli_For As String = ""
+
+    Private _Controlador_Configuracao_Geral As Classe_Configuracoes_Gerais_Ordem_Servico
+
+    ''' <summary>The general settings of the service orders (names of the details, situations, kinds).</summary>
+    Public ReadOnly Property Controlador_Configuracao_Geral As Classe_Configuracoes_Gerais_Ordem_Servico
+        Get
+            If _Controlador_Configuracao_Geral Is Nothing Then _Controlador_Configuracao_Geral = New Classe_Configuracoes_Gerais_Ordem_Servico
+            Return _Controlador_Configuracao_Geral
+        End Get
+    End Property
+
     ''' <summary>The settings of the service order screens.</summary>
     Public ReadOnly Property Controlador_Configuracao As Classe_Saida_Tela_Ordem_Servico_Configuracoes
         Get
