@@ -26,4 +26,64 @@ Public Class View_Contatos_Efetuados_Tipo
         End Set
     End Property
 
+    Private _Ordem_Cli_For As Integer
+    Public Property Ordem_Cli_For As Integer
+        Get
+            Return _Ordem_Cli_For
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Cli_For, value)
+        End Set
+    End Property
+
+    Private _Data As Date?
+    Public Property Data As Date?
+        Get
+            Return _Data
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data, value)
+        End Set
+    End Property
+
+    Private _Descricao As String
+    Public Property Descricao As String
+        Get
+            Return _Descricao
+        End Get
+        Set(value As String)
+            SetProperty(_Descricao, value)
+        End Set
+    End Property
+
+    Private _Ordem_Funcionario As Integer
+    Public Property Ordem_Funcionario As Integer
+        Get
+            Return _Ordem_Funcionario
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Funcionario, value)
+        End Set
+    End Property
+
+    Private _Codigo_Funcionario As String
+    Public Property Codigo_Funcionario As String
+        Get
+            Return _Codigo_Funcionario
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_Funcionario, value)
+        End Set
+    End Property
+
+    Private _Nome_Funcionario As String
+    Public Property Nome_Funcionario As String
+        Get
+            Return _Nome_Funcionario
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Funcionario, value)
+        End Set
+    End Property
+
 End Class

@@ -68,6 +68,16 @@ Public Class Classe_Cli_For
         End Get
     End Property
 
+    Private _Controlador_Efetuados As Classe_Cli_For_Efetuados
+
+    ''' <summary>The contacts made with the row (Pesquisar with its Ordem lists them).</summary>
+    Public ReadOnly Property Controlador_Efetuados As Classe_Cli_For_Efetuados
+        Get
+            If _Controlador_Efetuados Is Nothing Then _Controlador_Efetuados = New Classe_Cli_For_Efetuados
+            Return _Controlador_Efetuados
+        End Get
+    End Property
+
     ''' <summary>Whether the searches read the photos of the rows (the full search layout shows them).</summary>
     Public Property Pesquisar_Fotos As Boolean
 
