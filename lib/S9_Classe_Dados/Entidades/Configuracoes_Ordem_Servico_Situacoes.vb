@@ -26,4 +26,14 @@ Public Class Configuracoes_Ordem_Servico_Situacoes
         End Set
     End Property
 
+    Private _Nome_Situacao As String
+    Public Property Nome_Situacao As String
+        Get
+            Return _Nome_Situacao
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Situacao, value)
+        End Set
+    End Property
+
 End Class

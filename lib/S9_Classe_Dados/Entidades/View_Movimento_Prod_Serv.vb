@@ -1,3 +1,4 @@
+Imports System.ComponentModel.DataAnnotations.Schema
 Imports System.Collections.ObjectModel
 Imports JaltaRio_Classe_Dados
 
@@ -457,6 +458,22 @@ Public Class View_Movimento_Prod_Serv
         Set(value As ICollection(Of View_Movimento_Prod_Serv_Lote))
             SetProperty(_NView_Movimento_Prod_Serv_Lote, value)
         End Set
+    End Property
+
+    ''' <summary>The item's serial numbers (the same list as NView_Movimento_Prod_Serv_Serie).</summary>
+    <NotMapped>
+    Public ReadOnly Property Lista_Serie As ICollection(Of View_Movimento_Prod_Serv_Serie)
+        Get
+            Return NView_Movimento_Prod_Serv_Serie
+        End Get
+    End Property
+
+    ''' <summary>The item's lots (the same list as NView_Movimento_Prod_Serv_Lote).</summary>
+    <NotMapped>
+    Public ReadOnly Property Lista_Lote As ICollection(Of View_Movimento_Prod_Serv_Lote)
+        Get
+            Return NView_Movimento_Prod_Serv_Lote
+        End Get
     End Property
 
     Private _ICMS_Normal_Valor As Decimal
