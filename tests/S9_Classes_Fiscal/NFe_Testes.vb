@@ -79,4 +79,20 @@ Public Class NFe_Testes
         Assert.Equal(1, Resposta.tMed)
     End Sub
 
+    <Fact>
+    Public Sub Exportacao_Grava_O_XML_E_O_Cancelamento()
+        Dim Pasta = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
+        IO.Directory.CreateDirectory(Pasta)
+        Try
+            Dim Notas = {New View_Movimento_Resumo_NFe With {.Chave_Acesso = "111", .Situacao = "A", .XML_NFe = "<nfeProc/>"},
+                         New View_Movimento_Resumo_NFe With {.Chave_Acesso = "222", .Situacao = "C", .XML_NFe = "<nfeProc/>", .XML_Cancelamento = "<procEventoNFe/>"},
+                         New View_Movimento_Resumo_NFe With {.Chave_Acesso = "333", .Situacao = "A"}}
+            Assert.Equal(3, Classe_Movimento_NFe_Exportar_XML.Exportar(Notas, Pasta))
+            Assert.True(IO.File.Exists(IO.Path.Combine(Pasta, "222-procEventoNFe.xml")))
+            Assert.Equal("<nfeProc/>", IO.File.ReadAllText(IO.Path.Combine(Pasta, "111-procNFe.xml")))
+        Finally
+            IO.Directory.Delete(Pasta, True)
+        End Try
+    End Sub
+
 End Class
