@@ -178,13 +178,14 @@ Public Class Financeiro_Formas_Recebimento_Pagamento_v2
         End Set
     End Property
 
-    Private _Ordem_Entidade_Beneficiaria_Troco As Integer
-    Public Property Ordem_Entidade_Beneficiaria_Troco As Integer
+    Private _Ordem_Movimento As Integer
+    ''' <summary>The movement (sale, entry) the settlement belongs to, when it belongs to one.</summary>
+    Public Property Ordem_Movimento As Integer
         Get
-            Return _Ordem_Entidade_Beneficiaria_Troco
+            Return _Ordem_Movimento
         End Get
         Set(value As Integer)
-            SetProperty(_Ordem_Entidade_Beneficiaria_Troco, value)
+            SetProperty(_Ordem_Movimento, value)
         End Set
     End Property
 

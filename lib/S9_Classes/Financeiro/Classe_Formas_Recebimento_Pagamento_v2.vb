@@ -1,3 +1,4 @@
+Imports System.Data.Entity
 Imports System.Collections.ObjectModel
 Imports JaltaRio_Classe_Dados
 Imports S9_Ambiente
@@ -519,6 +520,74 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
         If Valor_Pago_Recebido_Calculado <= 0 Then Throw New Campo_Obrigatorio_Branco("Valor")
         If Valor_Faltante <= 0 Then Throw New Campo_Incorreto("Valor", "Não há valor restante para gerar uma nova conta.")
     End Sub
+#End Region
+
+#Region "Gravação"
+    ''' <summary>
+    ''' Writes the settlement as it stands (its figures closed by Confirmar_Recebimento without the checks) with its
+    ''' cheques, card slips and installments. A movement's settlement carries the movement in Linha.Ordem_Movimento.
+    ''' </summary>
+    Public Sub Gravar_Linha()
+        Confirmar_Recebimento(False)
+        Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+            If _Linha.Ordem = 0 Then
+                Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Add(_Linha)
+            Else
+                Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Attach(_Linha)
+                Contexto.Entry(_Linha).State = Data.Entity.EntityState.Modified
+            End If
+            Contexto.SaveChanges()
+            Dim Registro = _Linha.Ordem
+            Dim Formas = Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)()
+            Formas.RemoveRange(Formas.Where(Function(F) F.Ordem_Formas_Recebimento_Pagamento = Registro).ToList())
+            For Each Forma In Controlador_Cheques.Lista_Formas_Contas.Concat(Controlador_Cartoes.Lista_Formas_Contas).Concat(Controlador_Parcelamento.Lista_Formas_Contas)
+                Formas.Add(New Financeiro_Formas_Recebimento_Pagamento_Contas_v2 With {
+                    .Ordem_Formas_Recebimento_Pagamento = Registro, .Ordem_Cli_For = Forma.Ordem_Cli_For, .Tipo = Forma.Tipo,
+                    .Numero_Parcela = Forma.Numero_Parcela, .Quantidade_Parcelas = Forma.Quantidade_Parcelas, .Data_Vencimento = Forma.Data_Vencimento,
+                    .Valor = Forma.Valor, .Valor_Taxa = Forma.Valor_Taxa, .Ordem_Banco = Forma.Ordem_Banco, .Agencia = Forma.Agencia, .Conta = Forma.Conta,
+                    .Cheque_Numero = Forma.Cheque_Numero, .Cheque_Chave_Unica = Forma.Cheque_Chave_Unica,
+                    .Ordem_Administradora_Cartao = Forma.Ordem_Administradora_Cartao, .Cartao_Numero = Forma.Cartao_Numero,
+                    .Ordem_Conta_Bancaria = Forma.Ordem_Conta_Bancaria, .Conta_Prevista = Forma.Conta_Prevista})
+            Next
+            Contexto.SaveChanges()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Reads the settlement of the movement Ordem_Movimento: its amounts and charges, and its cheques, card slips and
+    ''' installments back into the sub-controllers. False when the movement has none.
+    ''' </summary>
+    Public Function Acha1(Ordem_Movimento As Integer) As Boolean
+        Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+            Dim Registro = Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().AsNoTracking().Where(Function(R) R.Ordem_Movimento = Ordem_Movimento).
+                OrderByDescending(Function(R) R.Ordem).FirstOrDefault()
+            If Registro Is Nothing Then Return False
+            Dim Ordem_Registro = Registro.Ordem
+            Dim Formas = Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)().AsNoTracking().
+                Where(Function(F) F.Ordem_Formas_Recebimento_Pagamento = Ordem_Registro).OrderBy(Function(F) F.Numero_Parcela).ToList()
+            _Linha = Registro
+            _Juros = Registro.Juros
+            _Multa = Registro.Multa
+            _Desconto = Registro.Desconto
+            _Ajuste = Registro.Ajuste
+            Dim Cheques = {Tipos_Conta.Cheque, Tipos_Conta.Cheque_Pre, Tipos_Conta.Cheque_A_Vista, Tipos_Conta.Cheque_Prazo}.Select(Function(T) Classe_Financeiro_Contas_Filtros_v2.Codigo(T)).ToList()
+            Dim Cartoes = {Tipos_Conta.Cart_o_de_Cr_dito, Tipos_Conta.Cart_o_de_D_bito, Tipos_Conta.Cart_o_de_Conv_nio, Tipos_Conta.Cartoes}.Select(Function(T) Classe_Financeiro_Contas_Filtros_v2.Codigo(T)).ToList()
+            Controlador_Cheques.Lista_Formas_Contas.Clear()
+            Controlador_Cartoes.Lista_Formas_Contas.Clear()
+            Controlador_Parcelamento.Lista_Formas_Contas.Clear()
+            For Each Forma In Formas
+                If Cheques.Contains(Forma.Tipo) Then
+                    Controlador_Cheques.Lista_Formas_Contas.Add(Forma)
+                ElseIf Cartoes.Contains(Forma.Tipo) Then
+                    Controlador_Cartoes.Lista_Formas_Contas.Add(Forma)
+                Else
+                    Controlador_Parcelamento.Lista_Formas_Contas.Add(Forma)
+                End If
+            Next
+        End Using
+        Envia_Propriedade_Alterada("")
+        Return True
+    End Function
 #End Region
 
 End Class
