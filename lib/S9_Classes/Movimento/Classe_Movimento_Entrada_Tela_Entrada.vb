@@ -34,6 +34,13 @@ Public Class Classe_Movimento_Entrada_Tela_Entrada
         Return New Classe_movimento_Entrada_Permissoes_Func
     End Function
 
+    ''' <summary>The current employee's permissions on the purchase screen.</summary>
+    Public ReadOnly Property Controlador_Permissoes As Classe_movimento_Entrada_Permissoes_Func
+        Get
+            Return DirectCast(Permissoes_Movimento, Classe_movimento_Entrada_Permissoes_Func)
+        End Get
+    End Property
+
     Public Overrides ReadOnly Property Entrada_Saida_Enum As Tipos_Operacao
         Get
             Return Tipos_Operacao.Entrada

@@ -180,6 +180,139 @@ Public Class Classe_Saida_Tela_Ordem_Servico
         End Get
     End Property
 
+
+    ''' <summary>
+    ''' The current employee's permissions on the service order screens. Permissoes_Alteradas marks
+    ''' that the permissions changed while the order was open (a supervisor's release); it is cleared
+    ''' when the list is read again (Inicia_Lista_Validacao_Permissoes_Funcionarios).
+    ''' </summary>
+    Public Class Permissoes_Ordem_Servico
+        Inherits Permissoes
+
+        Public Sub New(Ordem_Funcionario As Integer)
+            MyBase.New("Ordem_Servico", Ordem_Funcionario)
+        End Sub
+
+        Public Property Permissoes_Alteradas As Boolean
+
+        ''' <summary>Reads the employee's permissions again, dropping the releases given.</summary>
+        Public Sub Inicia_Lista_Validacao_Permissoes_Funcionarios()
+            Itens.Clear()
+            For Each Item In New Permissoes(Tela, Ordem_Funcionario).Itens
+                Itens.Add(Item)
+            Next
+            Permissoes_Alteradas = False
+        End Sub
+
+        Public ReadOnly Property CLI_FOR_INFO_VER_CONTAS_PAGAR As Boolean
+            Get
+                Return Valor_Boolean("CLI_FOR_INFO_VER_CONTAS_PAGAR")
+            End Get
+        End Property
+
+        Public ReadOnly Property CLI_FOR_INFO_VER_CONTAS_RECEBER As Boolean
+            Get
+                Return Valor_Boolean("CLI_FOR_INFO_VER_CONTAS_RECEBER")
+            End Get
+        End Property
+
+        Public ReadOnly Property CLI_FOR_INFO_VER_CONTATOS As Boolean
+            Get
+                Return Valor_Boolean("CLI_FOR_INFO_VER_CONTATOS")
+            End Get
+        End Property
+
+        Public ReadOnly Property CLI_FOR_INFO_VER_CONTA_CLIENTE As Boolean
+            Get
+                Return Valor_Boolean("CLI_FOR_INFO_VER_CONTA_CLIENTE")
+            End Get
+        End Property
+
+        Public ReadOnly Property CLI_FOR_INFO_VER_CREDITO As Boolean
+            Get
+                Return Valor_Boolean("CLI_FOR_INFO_VER_CREDITO")
+            End Get
+        End Property
+
+        Public ReadOnly Property CLI_FOR_INFO_VER_OS As Boolean
+            Get
+                Return Valor_Boolean("CLI_FOR_INFO_VER_OS")
+            End Get
+        End Property
+
+        Public ReadOnly Property CLI_FOR_INFO_VER_VENDAS As Boolean
+            Get
+                Return Valor_Boolean("CLI_FOR_INFO_VER_VENDAS")
+            End Get
+        End Property
+
+        Public ReadOnly Property NAO_PODE_ENCONTRAR As Boolean
+            Get
+                Return Valor_Boolean("NAO_PODE_ENCONTRAR")
+            End Get
+        End Property
+
+        Public ReadOnly Property PODE_ALTERAR_INFORMACOES_ORCAMENTO As Boolean
+            Get
+                Return Valor_Boolean("PODE_ALTERAR_INFORMACOES_ORCAMENTO")
+            End Get
+        End Property
+
+        Public ReadOnly Property PODE_ALTERAR_PROBLEMA_ENCONTRADO As Boolean
+            Get
+                Return Valor_Boolean("PODE_ALTERAR_PROBLEMA_ENCONTRADO")
+            End Get
+        End Property
+
+        Public ReadOnly Property PODE_ALTERAR_PROBLEMA_RELATADO As Boolean
+            Get
+                Return Valor_Boolean("PODE_ALTERAR_PROBLEMA_RELATADO")
+            End Get
+        End Property
+
+        Public ReadOnly Property PODE_ALTERAR_PRODUTOS As Boolean
+            Get
+                Return Valor_Boolean("PODE_ALTERAR_PRODUTOS")
+            End Get
+        End Property
+
+        Public ReadOnly Property PODE_ALTERAR_SERVICOS As Boolean
+            Get
+                Return Valor_Boolean("PODE_ALTERAR_SERVICOS")
+            End Get
+        End Property
+
+        Public ReadOnly Property PODE_ALTERAR_SERVICOS_EXECUTADOS As Boolean
+            Get
+                Return Valor_Boolean("PODE_ALTERAR_SERVICOS_EXECUTADOS")
+            End Get
+        End Property
+
+        Public ReadOnly Property PODE_FECHAR As Boolean
+            Get
+                Return Valor_Boolean("PODE_FECHAR")
+            End Get
+        End Property
+
+        Public ReadOnly Property PODE_REABRIR As Boolean
+            Get
+                Return Valor_Boolean("PODE_REABRIR")
+            End Get
+        End Property
+    End Class
+
+    Private _Controlador_Permissoes As Permissoes_Ordem_Servico
+
+    ''' <summary>The current employee's permissions on the service order screens.</summary>
+    Public ReadOnly Property Controlador_Permissoes As Permissoes_Ordem_Servico
+        Get
+            If _Controlador_Permissoes Is Nothing Then
+                _Controlador_Permissoes = New Permissoes_Ordem_Servico(If(S9_Ambiente.Ambiente.Usuario_Atual.Instancia Is Nothing, 0, CInt(S9_Ambiente.Ambiente.Usuario_Atual.Instancia.Ordem)))
+            End If
+            Return _Controlador_Permissoes
+        End Get
+    End Property
+
     ''' <summary>The settings of the service order screens.</summary>
     Public ReadOnly Property Controlador_Configuracao As Classe_Saida_Tela_Ordem_Servico_Configuracoes
         Get

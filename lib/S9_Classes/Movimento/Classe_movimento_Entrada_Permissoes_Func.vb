@@ -12,4 +12,24 @@ Public Class Classe_movimento_Entrada_Permissoes_Func
         Return Permitido(Mensagem IsNot Nothing, Mensagem)
     End Function
 
+    Public Function ENTRADAS_PERMITE_CONFIG_IMPORTACAO_XML(Optional Mensagem As String = Nothing) As Boolean
+        Return Permitido(Mensagem IsNot Nothing, Mensagem)
+    End Function
+
+    Public Function ENTRADAS_PERMITE_ENVIAR_NFE(Optional Mensagem As String = Nothing) As Boolean
+        Return Permitido(Mensagem IsNot Nothing, Mensagem)
+    End Function
+
+    Public Function ENTRADAS_PERMITE_IMPORTAR_SAIDA_NA_DEVOLUCAO(Optional Mensagem As String = Nothing) As Boolean
+        Return Permitido(Mensagem IsNot Nothing, Mensagem)
+    End Function
+
+    Public Function ENTRADAS_PERMITE_IMPORTAR_XML(Optional Mensagem As String = Nothing) As Boolean
+        Return Permitido(Mensagem IsNot Nothing, Mensagem)
+    End Function
+
+    Public Function ENTRADAS_USAR_F11(Optional Mensagem As String = Nothing) As Boolean
+        Return Permitido(Mensagem IsNot Nothing, Mensagem)
+    End Function
+
 End Class
