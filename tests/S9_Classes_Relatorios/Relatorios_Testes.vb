@@ -167,4 +167,16 @@ Public Class Relatorios_Testes
         Assert.Equal({"Caio", "Ana"}, Area.Por_Area(Vendas, Clientes).Select(Function(L) L.Nome))
     End Sub
 
+    <Fact>
+    Public Sub Vendas_Com_Desconto_Somam_Os_Descontos_Dos_Itens_E_Da_Venda_E_Deixam_De_Fora_As_Sem_Desconto()
+        Dim Vendas = {New Movimento With {.Sequencia = 1, .Ordem_Vendedor1 = 3, .Preco_Total_Sem_Desconto_Somado = 200D, .Desconto_Valor_Somado = 10D, .Desconto_Total_Geral = 10D, .Preco_Final_Somado = 180D},
+                      New Movimento With {.Sequencia = 2, .Preco_Total_Sem_Desconto_Somado = 50D, .Preco_Final_Somado = 50D}}
+
+        Dim Linhas = Classe_Vendas_Desconto_Relatorio.Com_Desconto(Vendas, New Dictionary(Of Integer, String) From {{3, "3 - Rui"}})
+
+        Assert.Equal(1, Linhas.Count)
+        Assert.Equal({20D, 10D}, {Linhas(0).Desconto, Linhas(0).Percentual})
+        Assert.Equal("3 - Rui", Linhas(0).Vendedor)
+    End Sub
+
 End Class
