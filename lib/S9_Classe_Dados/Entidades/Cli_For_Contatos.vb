@@ -46,4 +46,74 @@ Public Class Cli_For_Contatos
         End Set
     End Property
 
+    Private _Telefone As String
+    Public Property Telefone As String
+        Get
+            Return _Telefone
+        End Get
+        Set(value As String)
+            SetProperty(_Telefone, value)
+        End Set
+    End Property
+
+    Private _Ramal As String
+    Public Property Ramal As String
+        Get
+            Return _Ramal
+        End Get
+        Set(value As String)
+            SetProperty(_Ramal, value)
+        End Set
+    End Property
+
+    Private _Cargo As String
+    Public Property Cargo As String
+        Get
+            Return _Cargo
+        End Get
+        Set(value As String)
+            SetProperty(_Cargo, value)
+        End Set
+    End Property
+
+    Private _Tipo_Email As String
+    Public Property Tipo_Email As String
+        Get
+            Return _Tipo_Email
+        End Get
+        Set(value As String)
+            SetProperty(_Tipo_Email, value)
+        End Set
+    End Property
+
+    Private _Dia_Aniv As Short
+    Public Property Dia_Aniv As Short
+        Get
+            Return _Dia_Aniv
+        End Get
+        Set(value As Short)
+            SetProperty(_Dia_Aniv, value)
+        End Set
+    End Property
+
+    Private _Mes_Aniv As Short
+    Public Property Mes_Aniv As Short
+        Get
+            Return _Mes_Aniv
+        End Get
+        Set(value As Short)
+            SetProperty(_Mes_Aniv, value)
+        End Set
+    End Property
+
+    Private _Ano_Aniv As Short
+    Public Property Ano_Aniv As Short
+        Get
+            Return _Ano_Aniv
+        End Get
+        Set(value As Short)
+            SetProperty(_Ano_Aniv, value)
+        End Set
+    End Property
+
 End Class

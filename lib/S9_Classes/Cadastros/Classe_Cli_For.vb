@@ -78,6 +78,21 @@ Public Class Classe_Cli_For
         End Get
     End Property
 
+    Private _Controlador_Contatos As Classe_Cli_For_Contatos
+
+    ''' <summary>The people to talk to at the row (Acha_Contatos lists them).</summary>
+    Public ReadOnly Property Controlador_Contatos As Classe_Cli_For_Contatos
+        Get
+            If _Controlador_Contatos Is Nothing Then _Controlador_Contatos = New Classe_Cli_For_Contatos
+            Return _Controlador_Contatos
+        End Get
+    End Property
+
+    ''' <summary>Lists the contacts of the current row (Atualizar: read again from the database).</summary>
+    Public Sub Acha_Contatos(Optional Atualizar As Boolean = False)
+        Controlador_Contatos.Pesquisar(If(Linha Is Nothing, 0, Linha.Ordem), Atualizar)
+    End Sub
+
     ''' <summary>Whether the searches read the photos of the rows (the full search layout shows them).</summary>
     Public Property Pesquisar_Fotos As Boolean
 
