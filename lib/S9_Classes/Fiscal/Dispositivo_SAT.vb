@@ -43,6 +43,11 @@ Public Class Dispositivo_SAT
         Throw New InvalidOperationException(SEM_SAT)
     End Function
 
+    ''' <summary>Asks the device its operational status (serial number, maker ...); returns the device's answer.</summary>
+    Public Function Consultar_Status_Operacional(Codigo_Ativacao As String) As String
+        Throw New InvalidOperationException(SEM_SAT)
+    End Function
+
     ''' <summary>Changes the activation code (Opcao 1) or the emergency code (Opcao 2).</summary>
     Public Function Trocar_Codigo_De_Ativacao(Codigo_Atual As String, Opcao As Integer, Novo_Codigo As String, Confirmacao As String) As String
         Throw New InvalidOperationException(SEM_SAT)
