@@ -176,6 +176,7 @@ Public MustInherit Class Classe_Movimento_Item
 
     ''' <summary>Adds the item to the list as its last line.</summary>
     Public Sub Lista_Adiciona_Linha(Item As Movimento_Item)
+        Item.Controlador_Movimento_Item = Me
         Item.Linha_Banco_Dados.Numero_Linha = If(_Lista.Count = 0, 0, _Lista.Max(Function(I) I.Linha_Banco_Dados.Numero_Linha)) + 1
         Item.Editando = False
         _Lista.Add(Item)

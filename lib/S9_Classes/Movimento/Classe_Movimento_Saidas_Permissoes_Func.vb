@@ -10,8 +10,10 @@ Imports S9_Ambiente
 ''' employee who has the permission.
 ''' </summary>
 Public Class Classe_Movimento_Saidas_Permissoes_Func
+    Inherits Permissoes
 
-    Private _Permissoes As Permissoes
+    ' The seller's permissions, when they replace the current employee's (Substitui_Permissao_Atraves_Vendedor).
+    Private _Permissoes_Vendedor As Permissoes
     Private ReadOnly _Liberadas As New HashSet(Of String)
 
     Public Event Validar_Permissao(e As Permissoes_Movimento_Validar_EventArgs)
@@ -23,8 +25,7 @@ Public Class Classe_Movimento_Saidas_Permissoes_Func
     End Sub
 
     Public Sub New(Tela As String)
-        Me.Tela = Tela
-        _Permissoes = New Permissoes(Tela, Usuario_Atual_Ordem())
+        MyBase.New(Tela, Usuario_Atual_Ordem())
     End Sub
 
     Private Shared Function Usuario_Atual_Ordem() As Integer
@@ -32,26 +33,29 @@ Public Class Classe_Movimento_Saidas_Permissoes_Func
         Return CInt(Ambiente.Usuario_Atual.Instancia.Ordem)
     End Function
 
-    ''' <summary>The screen's name in the permissions.</summary>
-    Public ReadOnly Property Tela As String
-
     ''' <summary>
     ''' The movement's seller becomes the employee whose permissions count (a sale entered by a
     ''' cashier for a seller); Permissoes_Recarregadas tells the screen.
     ''' </summary>
     Public Sub Substitui_Permissao_Atraves_Vendedor(Ordem_Vendedor As Integer)
-        If Ordem_Vendedor = 0 OrElse Ordem_Vendedor = _Permissoes.Ordem_Funcionario Then Exit Sub
-        _Permissoes = New Permissoes(Tela, Ordem_Vendedor)
+        If Ordem_Vendedor = 0 OrElse Ordem_Vendedor = Ordem_Funcionario Then Exit Sub
+        _Permissoes_Vendedor = New Permissoes(Tela, Ordem_Vendedor)
         _Liberadas.Clear()
         RaiseEvent Permissoes_Recarregadas()
     End Sub
+
+    ''' <summary>Whether the employee (or the seller who replaced him) has the yes/no permission.</summary>
+    Public Overrides Function Valor_Boolean(ID As String) As Boolean
+        If _Permissoes_Vendedor IsNot Nothing Then Return _Permissoes_Vendedor.Valor_Boolean(ID)
+        Return MyBase.Valor_Boolean(ID)
+    End Function
 
     ''' <summary>
     ''' Whether the employee has the permission (the caller's name); without it, and when
     ''' Pedir_Liberacao, the screen is asked for a supervisor's release.
     ''' </summary>
     Protected Function Permitido(Pedir_Liberacao As Boolean, Mensagem As String, <CallerMemberName> Optional ID As String = Nothing) As Boolean
-        If _Liberadas.Contains(ID) OrElse _Permissoes.Valor_Boolean(ID) Then Return True
+        If _Liberadas.Contains(ID) OrElse Valor_Boolean(ID) Then Return True
         If Not Pedir_Liberacao Then Return False
         Dim Args As New Permissoes_Movimento_Validar_EventArgs With {.Mensagem = Mensagem, .Permissao_Especifica = ID}
         RaiseEvent Validar_Permissao(Args)

@@ -38,6 +38,15 @@ Public Class Movimento_Item
         _Linha_Banco_Dados = Linha
     End Sub
 
+    ''' <summary>A new item for the items of a movement (Controlador_Movimento_Item).</summary>
+    Public Sub New(Controlador_Movimento_Item As Classe_Movimento_Item)
+        Me.New(New View_Movimento_Prod_Serv)
+        Me.Controlador_Movimento_Item = Controlador_Movimento_Item
+    End Sub
+
+    ''' <summary>The items of the movement the item belongs to.</summary>
+    Public Property Controlador_Movimento_Item As Classe_Movimento_Item
+
     Public Property Linha_Banco_Dados As View_Movimento_Prod_Serv
         Get
             Return _Linha_Banco_Dados

@@ -14,6 +14,10 @@ Public Class Movimento_Item_Entrada
         MyBase.New(Linha)
     End Sub
 
+    Public Sub New(Controlador_Movimento_Item As Classe_Movimento_Item)
+        MyBase.New(Controlador_Movimento_Item)
+    End Sub
+
     Public Property Ordem_Prod_Serv As Integer?
         Get
             Return Linha_Banco_Dados.Ordem_Prod_Serv

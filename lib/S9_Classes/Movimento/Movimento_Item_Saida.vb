@@ -18,6 +18,10 @@ Public Class Movimento_Item_Saida
         MyBase.New(Linha)
     End Sub
 
+    Public Sub New(Controlador_Movimento_Item As Classe_Movimento_Item)
+        MyBase.New(Controlador_Movimento_Item)
+    End Sub
+
     ''' <summary>The price table the item's price came from.</summary>
     Public Property Ordem_Preco As Integer
         Get
