@@ -46,4 +46,34 @@ Public Class Mensagem_Cidade_Estado
         End Set
     End Property
 
+    Private _Ordem_Filial As Integer
+    Public Property Ordem_Filial As Integer
+        Get
+            Return _Ordem_Filial
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Filial, value)
+        End Set
+    End Property
+
+    Private _Tipo_Exibicao As String
+    Public Property Tipo_Exibicao As String
+        Get
+            Return _Tipo_Exibicao
+        End Get
+        Set(value As String)
+            SetProperty(_Tipo_Exibicao, value)
+        End Set
+    End Property
+
+    Private _Mensagem As String
+    Public Property Mensagem As String
+        Get
+            Return _Mensagem
+        End Get
+        Set(value As String)
+            SetProperty(_Mensagem, value)
+        End Set
+    End Property
+
 End Class
