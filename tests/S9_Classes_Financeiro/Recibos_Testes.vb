@@ -33,4 +33,16 @@ Public Class Recibos_Testes
         Assert.Equal("Obs", Recibo.Linhas_Recibo(10))
     End Sub
 
+    <Fact>
+    Public Sub Recibo_Sem_Detalhe_Resume_As_Contas_Numa_Linha_Com_O_Saldo_Em_Aberto()
+        Dim Recibo As New Classe_Financeiro_Recibos(Tela_De_Origem.Contas_A_Receber, False) With {
+            .Lista_Contas_Em_Aberto = New List(Of Financeiro_Contas) From {New Financeiro_Contas With {.Valor_Total = 90D, .Valor_Pago = 30D}}}
+        Recibo.Gerar(New List(Of IFinanceiro_Contas) From {New Financeiro_Contas With {.Valor_Total = 10D}, New Financeiro_Contas With {.Valor_Total = 15D}}, True, False)
+
+        Assert.Equal(2, Recibo.Linhas_Recibo.Count)
+        Assert.StartsWith("Referente a 2 contas", Recibo.Linhas_Recibo(0))
+        Assert.StartsWith("Saldo a vencer: R$", Recibo.Linhas_Recibo(1))
+        Assert.Contains("60,00", Recibo.Linhas_Recibo(1))
+    End Sub
+
 End Class

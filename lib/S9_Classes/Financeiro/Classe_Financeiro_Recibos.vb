@@ -161,9 +161,10 @@ Public Class Classe_Financeiro_Recibos
     ''' <summary>
     ''' Makes a new receipt of the accounts settled: the value paid of them all (their charged value, or their value
     ''' when nothing was charged) and one line per account (description, due date, value paid); with
-    ''' Incluir_Saldo_Futuro a last line gives what is still open in Lista_Contas_Em_Aberto.
+    ''' Incluir_Saldo_Futuro a last line gives what is still open in Lista_Contas_Em_Aberto; without Detalhar_Contas
+    ''' one line sums the accounts up.
     ''' </summary>
-    Public Sub Gerar(Contas As IEnumerable(Of IFinanceiro_Contas), Optional Incluir_Saldo_Futuro As Boolean = False)
+    Public Sub Gerar(Contas As IEnumerable(Of IFinanceiro_Contas), Optional Incluir_Saldo_Futuro As Boolean = False, Optional Detalhar_Contas As Boolean = True)
         Dim Recibo As New Recibos
         Linha_Nova = True
         Iniciar_Recibo(Recibo)
@@ -178,6 +179,9 @@ Public Class Classe_Financeiro_Recibos
                        If(Conta.Data_Vencimento.HasValue, " - Venc. " & Conta.Data_Vencimento.Value.ToString("dd/MM/yyyy"), "") &
                        " - " & Pago.ToString("C", Cultura))
         Next
+        If Not Detalhar_Contas AndAlso Linhas.Count > 1 Then
+            Linhas = New List(Of String) From {"Referente a " & Linhas.Count & " contas - " & Total.ToString("C", Cultura)}
+        End If
         If Incluir_Saldo_Futuro AndAlso Lista_Contas_Em_Aberto IsNot Nothing Then
             Dim Saldo = Lista_Contas_Em_Aberto.Sum(Function(C) C.Valor_Total - C.Valor_Pago)
             Linhas.Add("Saldo a vencer: " & Saldo.ToString("C", Cultura))
