@@ -1,0 +1,182 @@
+Imports S9_Ambiente
+Imports S9_Ambiente.Enumerador
+Imports S9_Classe_Dados
+Imports S9_Excecao.Excecoes.Movimento
+Imports S9_Excecao.Excecoes.Validacao
+
+''' <summary>
+''' The transfer of goods between branches: an exit movement of the current branch with its items,
+''' whose transfer data (Controlador_Saida_Transferencia: number, description, branch it goes to,
+''' situation) stays pending until it is effected. Somente_Busca makes a controller used only to
+''' search transfers.
+''' </summary>
+Public Class Classe_Saida_Tela_Transferencia
+    Inherits Classe_Movimento(Of Movimento_Item_Saida, Classe_Movimento_Item_Saida_Tela_Saida)
+
+    Private ReadOnly _Somente_Busca As Boolean
+    Private ReadOnly _Controlador_Saida_Transferencia As New Classe_Movimento_Transferencias
+    Private _Achou_Linha As Boolean
+
+    Public Sub New(Somente_Busca As Boolean)
+        MyBase.New(S9_Ambiente.Enumerador.Movimento.Telas.Telas_Movimento.Saida, New Classe_Movimento_Item_Saida_Tela_Saida)
+        _Somente_Busca = Somente_Busca
+    End Sub
+
+    Public ReadOnly Property Somente_Busca As Boolean
+        Get
+            Return _Somente_Busca
+        End Get
+    End Property
+
+    Public Overrides ReadOnly Property Entrada_Saida_Enum As Tipos_Operacao
+        Get
+            Return Tipos_Operacao.Saida
+        End Get
+    End Property
+
+    ''' <summary>The transfer data of the movement.</summary>
+    Public ReadOnly Property Controlador_Saida_Transferencia As Classe_Movimento_Transferencias
+        Get
+            Return _Controlador_Saida_Transferencia
+        End Get
+    End Property
+
+    ''' <summary>Whether the last Pesquisa_Linha found the transfer.</summary>
+    Public ReadOnly Property Achou_Linha As Boolean
+        Get
+            Return _Achou_Linha
+        End Get
+    End Property
+
+    ''' <summary>A new movement with a new pending transfer.</summary>
+    Public Overrides Sub Nova_Linha()
+        MyBase.Nova_Linha()
+        _Controlador_Saida_Transferencia.Nova_Linha()
+    End Sub
+
+    ''' <summary>
+    ''' Reads the transfer: by the movement's key (Usar_Ordem, or no code given) or by the
+    ''' transfer's number (Procura_Codigo); a new transfer when none is found (Achou_Linha False).
+    ''' </summary>
+    Public Function Pesquisa_Linha(Ordem_Localizar As Object, Optional Procura_Codigo As Object = 0, Optional Usar_Ordem As Boolean = False) As Task
+        Dim Ordem_Movimento As Long = 0
+        Dim Codigo = CStr(If(Procura_Codigo, ""))
+        If Usar_Ordem OrElse Codigo = "" OrElse Codigo = "0" Then
+            Ordem_Movimento = CLng(If(Ordem_Localizar, 0))
+        ElseIf _Controlador_Saida_Transferencia.Acha1(Function(T) T.Numero = Codigo, Nothing, True) Then
+            Ordem_Movimento = _Controlador_Saida_Transferencia.Linha.Ordem_Movimento
+        End If
+        _Achou_Linha = Ordem_Movimento <> 0 AndAlso Acha1(Ordem_Movimento)
+        If _Achou_Linha Then
+            _Controlador_Saida_Transferencia.Pesquisar(CInt(Linha.Ordem))
+        Else
+            Nova_Linha()
+        End If
+        Return Task.CompletedTask
+    End Function
+
+    ''' <summary>
+    ''' Checks the description and the branch the transfer goes to, and makes the customer record
+    ''' of that branch the movement's customer. False when the branch is not found.
+    ''' </summary>
+    Public Function Pesquisar_Cliente_Transferencia(Descricao As String) As Task(Of Boolean)
+        Dim Transferencia = _Controlador_Saida_Transferencia.Linha
+        If String.IsNullOrWhiteSpace(Descricao) Then Throw New Campo_Obrigatorio_Branco("Descrição", "Informe a descrição da transferência.")
+        If Transferencia.Ordem_Filial_Para = 0 Then Throw New Campo_Obrigatorio_Branco("Destino", "Informe a filial de destino.")
+        Transferencia.Descricao = Descricao
+        Dim Filial_Para As Filiais
+        Using Contexto As New S9DbContext(S9DbContext.Conexao)
+            Dim Ordem_Para = Transferencia.Ordem_Filial_Para
+            Filial_Para = Contexto.Set(Of Filiais)().FirstOrDefault(Function(F) F.Ordem = Ordem_Para)
+        End Using
+        If Filial_Para Is Nothing Then Return Task.FromResult(False)
+        If Filial_Para.Ordem_Cli_For = 0 Then Throw New Campo_Incorreto("Destino", "A filial de destino não tem cadastro de cliente.")
+        Linha.Ordem_Cli_For = Filial_Para.Ordem_Cli_For
+        Return Task.FromResult(True)
+    End Function
+
+    ''' <summary>Writes the movement and its pending transfer, so that items can be entered.</summary>
+    Public Sub Iniciar_Transferencia()
+        Validar_Destino(Linha.Ordem_Filial, _Controlador_Saida_Transferencia.Linha.Ordem_Filial_Para)
+        Gravar_Linha()
+        _Controlador_Saida_Transferencia.Linha.Ordem_Movimento = CInt(Linha.Ordem)
+        _Controlador_Saida_Transferencia.Gravar_Linha()
+    End Sub
+
+    ''' <summary>Refuses a transfer to no branch or to the branch it leaves from.</summary>
+    Public Shared Sub Validar_Destino(Ordem_Filial As Integer, Ordem_Filial_Para As Integer)
+        If Ordem_Filial_Para = 0 Then Throw New Campo_Obrigatorio_Branco("Destino", "Informe a filial de destino.")
+        If Ordem_Filial_Para = Ordem_Filial Then Throw New Campo_Incorreto("Destino", "A filial de destino deve ser diferente da filial de origem.")
+    End Sub
+
+    ''' <summary>Refuses a transfer with no item or with an item of no quantity.</summary>
+    Public Sub Validar_Movimento_Incompleto()
+        Validar_Itens_Transferencia(Controlador_Itens.Lista_Sem_Excluidos)
+    End Sub
+
+    Public Shared Sub Validar_Itens_Transferencia(Itens As IEnumerable(Of Movimento_Item))
+        If Itens Is Nothing OrElse Not Itens.Any Then Throw New Campo_Obrigatorio_Branco("Produtos", "Informe ao menos um produto para transferir.")
+        If Itens.Any(Function(I) I.Quantidade <= 0) Then Throw New Campo_Incorreto("Quantidade", "Há produto sem quantidade na transferência.")
+    End Sub
+
+    ''' <summary>Only a pending transfer, to another branch, may be effected.</summary>
+    Public Sub Validar_Efetivar_Transferencia()
+        If Not _Controlador_Saida_Transferencia.Pendente Then Throw New Movimentacao_Ja_Efetivada("Esta transferência já foi efetivada.")
+        Validar_Destino(Linha.Ordem_Filial, _Controlador_Saida_Transferencia.Linha.Ordem_Filial_Para)
+    End Sub
+
+    ''' <summary>Writes the movement and marks the transfer effected today. True when written.</summary>
+    Public Function Efetivar_Movimento() As Boolean
+        Dim Erro As Exception = Nothing
+        Dim Concluiu As Gravacao_ConcluidaEventHandler = Sub(ex) Erro = ex
+        AddHandler Gravacao_Concluida, Concluiu
+        Try
+            Gravar_Linha()
+        Finally
+            RemoveHandler Gravacao_Concluida, Concluiu
+        End Try
+        If Erro IsNot Nothing Then Throw Erro
+        With _Controlador_Saida_Transferencia
+            .Linha.Ordem_Movimento = CInt(Linha.Ordem)
+            .Linha.Situacao = Classe_Movimento_Transferencias.Codigo(Situacao_Transferencia.Efetivada)
+            .Linha.Data_Transferencia = Date.Today
+            .Gravar_Linha()
+        End With
+        Return True
+    End Function
+
+    ''' <summary>An effected transfer already received by the other branch cannot be undone.</summary>
+    Public Sub Validar_Desefetivar_Transferencia()
+        If _Controlador_Saida_Transferencia.Pendente Then Throw New Campo_Incorreto("Situação", "Esta transferência não foi efetivada.")
+        If _Controlador_Saida_Transferencia.Linha.Ordem_Movimento_Entrada <> 0 Then Throw New Campo_Incorreto("Situação", "Esta transferência já foi recebida pela filial de destino.")
+    End Sub
+
+    ''' <summary>
+    ''' After the screen confirms (Confirmar_Desefetivacao), puts the transfer back to pending.
+    ''' True when undone.
+    ''' </summary>
+    Public Function Desefetivar_Movimento(Ordem_Motivo As Integer, Pedir_Confirmacao As Boolean) As Boolean
+        If Pedir_Confirmacao AndAlso Not Confirmar_Desefetivar() Then Return False
+        With _Controlador_Saida_Transferencia
+            .Linha.Situacao = Classe_Movimento_Transferencias.Codigo(Situacao_Transferencia.Pendente)
+            .Linha.Data_Transferencia = Nothing
+            .Gravar_Linha()
+        End With
+        Return True
+    End Function
+
+    ''' <summary>Refuses to delete a transfer that has fiscal documents issued.</summary>
+    Public Sub Validar_Documentos_Fiscais_Emitidos()
+        Controlador_Documentos_Fiscais.Pesquisar(CInt(Linha.Ordem))
+        If Controlador_Documentos_Fiscais.Lista IsNot Nothing AndAlso Controlador_Documentos_Fiscais.Lista.Count > 0 Then
+            Throw New Campo_Incorreto("Documentos Fiscais", "Esta transferência tem documentos fiscais emitidos e não pode ser apagada.")
+        End If
+    End Sub
+
+    ''' <summary>Deletes the transfer data with the movement.</summary>
+    Public Overrides Sub Apagar_Linha()
+        If _Controlador_Saida_Transferencia.Linha IsNot Nothing AndAlso Not _Controlador_Saida_Transferencia.Linha_Nova Then _Controlador_Saida_Transferencia.Apagar_Linha()
+        MyBase.Apagar_Linha()
+    End Sub
+
+End Class
