@@ -5,6 +5,7 @@ Imports System.Windows
 Imports System.Windows.Input
 Imports S9_Funcoes.Dialogo
 Imports TXTextControl
+Imports S9_Classes
 Imports System.Drawing.Imaging
 Imports System.Drawing
 
