@@ -189,4 +189,14 @@ Public Class Financeiro_Formas_Recebimento_Pagamento_v2
         End Set
     End Property
 
+    Private _Ordem_Entidade_Beneficiaria_Troco As Integer
+    Public Property Ordem_Entidade_Beneficiaria_Troco As Integer
+        Get
+            Return _Ordem_Entidade_Beneficiaria_Troco
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Entidade_Beneficiaria_Troco, value)
+        End Set
+    End Property
+
 End Class
