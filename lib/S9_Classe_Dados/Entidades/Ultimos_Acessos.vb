@@ -76,4 +76,45 @@ Public Class Ultimos_Acessos
         End Set
     End Property
 
+    ' Whose access it is: the branch, the employee and the screen (the search's name).
+    Private _Ordem_Filial As Integer
+    Public Property Ordem_Filial As Integer
+        Get
+            Return _Ordem_Filial
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Filial, value)
+        End Set
+    End Property
+
+    Private _Ordem_Funcionario As Integer
+    Public Property Ordem_Funcionario As Integer
+        Get
+            Return _Ordem_Funcionario
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Funcionario, value)
+        End Set
+    End Property
+
+    Private _Tela As String
+    Public Property Tela As String
+        Get
+            Return _Tela
+        End Get
+        Set(value As String)
+            SetProperty(_Tela, value)
+        End Set
+    End Property
+
+    Private _Data_Acesso As Date
+    Public Property Data_Acesso As Date
+        Get
+            Return _Data_Acesso
+        End Get
+        Set(value As Date)
+            SetProperty(_Data_Acesso, value)
+        End Set
+    End Property
+
 End Class
