@@ -65,12 +65,14 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Movimento, "NF-e: Situação do Serviço", "NFe_Consulta_Situacao_Servico", Function() New Tela_NFe_Consulta_Situacao_Servico(S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe))
         Entrada(Menu_Principal.Movimento, "NF-e: Endereços dos WebServices", "NFe_WebServices", Function() New Tela_NFe_Webservices(S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe))
         Entrada(Menu_Principal.Escritorio, "Configuração de Impressoras", "Configuracao_Impressoras", Function() New Tela_Configuracao_Impressoras)
+        Entrada(Menu_Principal.Escritorio, "Parâmetros Fiscais da Filial", "Parametros_Fiscais_Filial", Function() New UC_Fiscal_Gravar_Config_Filial)
         Entrada(Menu_Principal.Escritorio, "Mala Direta - Manutenção", "Mala_Direta_Manutencao", Function() New Tela_MalaDireta_Manutencao)
 
         Menu_Principal.Items.Add(SubMenu_Relatorios)
         Entrada(SubMenu_Relatorios, "Plano de Contas", "Relatorio_Plano_Contas", Function() New Tela_Rel_Plano_Contas)
         Entrada(SubMenu_Relatorios, "Resumo Geral", "Relatorio_Resumo_Geral", Function() New Tela_Rel_Resumo_Geral)
         Entrada(SubMenu_Relatorios, "Vendas em Várias Filiais", "Relatorio_Vendas_Varias_Filiais", Function() New Tela_Rel_Vendas_Varias_Filiais)
+        Entrada(SubMenu_Relatorios, "Vendas Diárias em Várias Filiais", "Relatorio_Vendas_Diarias_Varias_Filiais", Function() New Tela_Rel_Vendas_Diarias_Varias_Filiais)
     End Sub
 
     Private Shared Function Controlador_Geral() As S9_Classes.Classe_Geral
