@@ -16,6 +16,7 @@ Public Class Classe_Saida_Tela_Transferencia
     Private ReadOnly _Somente_Busca As Boolean
     Private ReadOnly _Controlador_Saida_Transferencia As New Classe_Movimento_Transferencias
     Private _Achou_Linha As Boolean
+    Private _Controlador_Entrada_Transferencia As Classe_Movimento_Entrada_Tela_Entrada
 
     Public Sub New(Somente_Busca As Boolean)
         MyBase.New(S9_Ambiente.Enumerador.Movimento.Telas.Telas_Movimento.Saida, New Classe_Movimento_Item_Saida_Tela_Saida)
@@ -38,6 +39,14 @@ Public Class Classe_Saida_Tela_Transferencia
     Public ReadOnly Property Controlador_Saida_Transferencia As Classe_Movimento_Transferencias
         Get
             Return _Controlador_Saida_Transferencia
+        End Get
+    End Property
+
+    ''' <summary>The entry the receiving branch makes of the transfer (its customer, operation and item taxes).</summary>
+    Public ReadOnly Property Controlador_Entrada_Transferencia As Classe_Movimento_Entrada_Tela_Entrada
+        Get
+            If _Controlador_Entrada_Transferencia Is Nothing Then _Controlador_Entrada_Transferencia = New Classe_Movimento_Entrada_Tela_Entrada
+            Return _Controlador_Entrada_Transferencia
         End Get
     End Property
 
