@@ -14,7 +14,7 @@ Public Class Classe_Cheques
 
     ''' <summary>True when the line is a valid CMC-7; the fields are then filled.</summary>
     Public Function Ler_Codigo_Barras(Codigo As String) As Boolean
-        Dim Digitos = New String(If(Codigo, "").Where(Function(C) Char.IsDigit(C)).ToArray())
+        Dim Digitos = JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(Codigo)
         If Digitos.Length <> 30 Then Return False
 
         ' Groups: bank(3) branch(4) | check of 9-18 (1) | clearing(3) number(6) type(1) |

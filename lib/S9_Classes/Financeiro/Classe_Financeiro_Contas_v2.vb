@@ -124,7 +124,7 @@ Public Class Classe_Financeiro_Contas_v2
         End If
 
         If Tipo_Pesquisa = Tipos_Pesquisa_Financeiro.Pesquisa_Por_Codigo_Interno_De_Barras Then
-            Dim Codigo = New String(If(Codigo_Digitavel, "").Where(Function(C) Char.IsDigit(C)).ToArray())
+            Dim Codigo = JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(Codigo_Digitavel)
             If Codigo.Length = 30 Then
                 Consulta = Consulta.Where(Function(C) C.Cheque_Chave_Unica = Codigo)
             Else

@@ -452,7 +452,7 @@ Public Class Classe_Movimento_NFe
     ''' </summary>
     Public Shared Function Gerar_Chave_Acesso(UF As String, Emissao As Date, CNPJ As String, Modelo As String, Serie As Integer,
                                               Numero As Integer, Tipo_Emissao As NFe_Tipo_Emissao, Codigo_Numerico As Integer) As String
-        Dim Digitos As String = New String(If(CNPJ, "").Where(Function(C) Char.IsDigit(C)).ToArray())
+        Dim Digitos As String = JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(CNPJ)
         If Digitos.Length <> 14 Then Throw New ArgumentException("O CNPJ do emitente deve ter 14 dígitos.")
         Dim Chave As String = Codigo_UF(UF).ToString("00") & Emissao.ToString("yyMM") & Digitos & CInt(Val(Modelo)).ToString("00") &
                               Serie.ToString("000") & Numero.ToString("000000000") & CInt(Tipo_Emissao).ToString() & Codigo_Numerico.ToString("00000000")
@@ -530,8 +530,8 @@ Public Class Classe_Movimento_NFe
 
         Dim Infnfe As New XElement(N + "infNFe", New XAttribute("Id", "NFe" & Chave), New XAttribute("versao", "4.00"), Ide, Emitente)
         If Destinatario IsNot Nothing Then
-            Dim CNPJ_Dest As String = New String(If(Destinatario.CNPJ, "").Where(Function(C) Char.IsDigit(C)).ToArray())
-            Dim CPF_Dest As String = New String(If(Destinatario.CPF, "").Where(Function(C) Char.IsDigit(C)).ToArray())
+            Dim CNPJ_Dest As String = JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(Destinatario.CNPJ)
+            Dim CPF_Dest As String = JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(Destinatario.CPF)
             Dim Destino As New XElement(N + "dest")
             If CNPJ_Dest <> "" Then Destino.Add(New XElement(N + "CNPJ", CNPJ_Dest)) Else If CPF_Dest <> "" Then Destino.Add(New XElement(N + "CPF", CPF_Dest))
             Destino.Add(New XElement(N + "xNome", Nota.Nome_Cli_For), New XElement(N + "indIEDest", "9"))

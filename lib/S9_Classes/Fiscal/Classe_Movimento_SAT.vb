@@ -57,7 +57,7 @@ Public Class Classe_Movimento_SAT
     ''' <summary>The checks of the sale's row.</summary>
     Public Shared Sub Valida_Movimento_SAT(Linha As Movimento)
         If Linha.Preco_Final_Somado <= 0 Then Throw New Campo_Incorreto("Valor Total", "O valor total da venda deve ser maior que zero para emitir o CF-e.")
-        Dim Documento As String = New String(If(Linha.NFCE_Cupom_Documento_Cliente, "").Where(Function(C) Char.IsDigit(C)).ToArray())
+        Dim Documento As String = JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(Linha.NFCE_Cupom_Documento_Cliente)
         If Documento <> "" AndAlso Not Documento_Valido(Documento) Then
             Throw New Campo_Incorreto("CPF/CNPJ do Consumidor", "O CPF/CNPJ do consumidor é inválido.")
         End If

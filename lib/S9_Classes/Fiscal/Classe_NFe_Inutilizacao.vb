@@ -52,7 +52,7 @@ Public Class Classe_NFe_Inutilizacao
     ''' <summary>The request of the voiding (inutNFe, layout 4.00, not signed) with its Id.</summary>
     Public Shared Function Montar_XML_Inutilizacao(Linha As NFe_Inutilizacao, UF As String, CNPJ As String, Producao As Boolean) As XDocument
         Dim N As XNamespace = Classe_Movimento_NFe.Namespace_NFe
-        Dim Digitos As String = New String(If(CNPJ, "").Where(Function(C) Char.IsDigit(C)).ToArray())
+        Dim Digitos As String = JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(CNPJ)
         If Digitos.Length <> 14 Then Throw New ArgumentException("O CNPJ do emitente deve ter 14 dígitos.")
         Dim cUF As Integer = Classe_Movimento_NFe.Codigo_UF(UF)
         Dim Id As String = "ID" & cUF.ToString("00") & Linha.Ano.ToString("00") & Digitos & CInt(Val(Linha.Modelo)).ToString("00") &
