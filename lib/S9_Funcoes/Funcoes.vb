@@ -175,6 +175,44 @@ Public Module Funcoes
             End Using
         End Function
 
+        ''' <summary>
+        ''' The price tables for a combo of the settings screens: Somente_Ativas leaves out the tables marked inactive,
+        ''' Incluir_Nenhuma puts first an empty row (Ordem 0) so that the setting may be left without a table,
+        ''' Ordenar_Por_Codigo / Ordenar_Por_Nome order them by order number or by name (the code first when both),
+        ''' Somente_Liberadas_Usuario keeps those the current employee may use. Local names where the list is used; the
+        ''' rows hold no place of use (as in Retorna_Tabelas_Preco_Liberadas).
+        ''' </summary>
+        Public Shared Function Retorna_Tabelas_Preco(Optional Somente_Ativas As Boolean = True,
+                                                     Optional Incluir_Nenhuma As Boolean = False,
+                                                     Optional Ordenar_Por_Codigo As Boolean = True,
+                                                     Optional Ordenar_Por_Nome As Boolean = False,
+                                                     Optional Local As S9_Ambiente.Enumerador.Local_Tabela_Preco = S9_Ambiente.Enumerador.Local_Tabela_Preco.Todos,
+                                                     Optional Somente_Liberadas_Usuario As Boolean = False) As List(Of S9_Classe_Dados.Tabelas_Preco)
+            Using Contexto As S9_Classe_Dados.S9DbContext = S9_Classe_Dados.S9DbContext.Conectar_S9_Real()
+                Dim Tabelas As IEnumerable(Of S9_Classe_Dados.Tabelas_Preco) = Contexto.Set(Of S9_Classe_Dados.Tabelas_Preco)().Where(Function(T) T.Ordem > 0).ToList()
+                If Somente_Ativas OrElse Somente_Liberadas_Usuario Then
+                    Dim Liberacoes = Contexto.Set(Of S9_Classe_Dados.View_Funcionarios_Tab_Bloqueadas_Tabelas_Preco)().ToList()
+                    If Somente_Ativas Then
+                        Dim Inativas = Liberacoes.Where(Function(L) L.Inativo).Select(Function(L) L.Ordem).ToList()
+                        Tabelas = Tabelas.Where(Function(T) Not Inativas.Contains(T.Ordem))
+                    End If
+                    If Somente_Liberadas_Usuario Then
+                        Dim Ordem_Funcionario As Integer = S9_Ambiente.Ambiente.Usuario_Atual.Instancia.Ordem
+                        Dim Liberadas = Liberacoes.Where(Function(L) L.Ordem_Funcionario = Ordem_Funcionario).Select(Function(L) L.Ordem).ToList()
+                        Tabelas = Tabelas.Where(Function(T) Liberadas.Contains(T.Ordem))
+                    End If
+                End If
+                If Ordenar_Por_Codigo Then
+                    Tabelas = Tabelas.OrderBy(Function(T) T.Ordem)
+                ElseIf Ordenar_Por_Nome Then
+                    Tabelas = Tabelas.OrderBy(Function(T) T.Nome)
+                End If
+                Dim Lista = Tabelas.ToList()
+                If Incluir_Nenhuma Then Lista.Insert(0, New S9_Classe_Dados.Tabelas_Preco With {.Ordem = 0, .Nome = ""})
+                Return Lista
+            End Using
+        End Function
+
     End Class
 
     ''' <summary>Menu helpers.</summary>
