@@ -109,7 +109,7 @@ Partial Public Class DocumentosManutencaoScreen
             Controlador.Apagar_Marcados_Automatico()
         Catch ex As Exception
             ' Shows the error and returns focus to the delete button.
-            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Icone:=Dialogo_Icones.Erro, Botao_Foco:=B_Apagar_Automatico)
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Icone:=Dialogo.Icones.Erro, Botao_Foco:=B_Apagar_Automatico)
         End Try
     End Sub
     Dim _Espera_Circular_Pesquisa As Espera_Circular
