@@ -11,6 +11,7 @@ Imports S9_Funcoes.Animacoes
 Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 Imports S9_Excecao.Excecoes.Permissao
+Imports JaltaRio_Classe_Dados
 
 Public Class Tela_Rel_Saldo_Caixas
 

@@ -74,6 +74,8 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Resumo Geral", "Relatorio_Resumo_Geral", Function() New Tela_Rel_Resumo_Geral)
         Entrada(SubMenu_Relatorios, "Vendas em Várias Filiais", "Relatorio_Vendas_Varias_Filiais", Function() New Tela_Rel_Vendas_Varias_Filiais)
         Entrada(SubMenu_Relatorios, "Vendas Diárias em Várias Filiais", "Relatorio_Vendas_Diarias_Varias_Filiais", Function() New Tela_Rel_Vendas_Diarias_Varias_Filiais)
+        Entrada(SubMenu_Relatorios, "Caixa", "Relatorio_Caixa", Function() New Tela_Rel_Caixa)
+        Entrada(SubMenu_Relatorios, "Saldos dos Caixas", "Relatorio_Saldos_Caixas", Function() New Tela_Rel_Saldo_Caixas)
     End Sub
 
     Private Shared Function Controlador_Geral() As S9_Classes.Classe_Geral

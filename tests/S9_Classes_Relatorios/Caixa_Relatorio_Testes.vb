@@ -1,0 +1,34 @@
+Imports S9_Ambiente.Enumerador.Financeiro
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports Xunit
+
+Public Class Caixa_Relatorio_Testes
+
+    Private Shared Function Recebimento(Dia As Integer, Tipo As Pagar_Receber, Dinheiro As Decimal, Troco As Decimal, Total As Decimal) As Financeiro_Formas_Recebimento_Pagamento_v2
+        Return New Financeiro_Formas_Recebimento_Pagamento_v2 With {.Data = New Date(2026, 3, Dia, 10, 0, 0), .Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipo),
+                                                                    .Dinheiro_Valor = Dinheiro, .Troco = Troco, .Valor_Total = Total}
+    End Function
+
+    <Fact>
+    Public Sub Caixa_Parte_Do_Saldo_Anterior_E_Soma_O_Dinheiro_Sem_Troco_Por_Dia()
+        Dim Recebimentos = {Recebimento(1, Pagar_Receber.Receber, 100D, 0D, 100D),
+                            Recebimento(2, Pagar_Receber.Receber, 50D, 5D, 80D),
+                            Recebimento(2, Pagar_Receber.Pagar, 20D, 0D, 20D),
+                            Recebimento(3, Pagar_Receber.Receber, 10D, 0D, 10D)}
+        Dim Saldo_Anterior As Decimal
+
+        Dim Por_Dia = Classe_Caixa_Relatorio.Montar_Linhas(Recebimentos, New Date(2026, 3, 2), New Date(2026, 3, 4), True, Saldo_Anterior)
+
+        Assert.Equal(100D, Saldo_Anterior)
+        Assert.Equal({45D, 10D}, Por_Dia.Select(Function(L) L.Entradas))
+        Assert.Equal({20D, 0D}, Por_Dia.Select(Function(L) L.Saidas))
+        Assert.Equal({30D, 0D}, Por_Dia.Select(Function(L) L.Outros))
+        Assert.Equal({125D, 135D}, Por_Dia.Select(Function(L) L.Saldo))
+
+        Dim Cada_Um = Classe_Caixa_Relatorio.Montar_Linhas(Recebimentos, New Date(2026, 3, 2), New Date(2026, 3, 3), False, Saldo_Anterior)
+        Assert.Equal({"Recebimento", "Pagamento"}, Cada_Um.Select(Function(L) L.Tipo))
+        Assert.Equal({145D, 125D}, Cada_Um.Select(Function(L) L.Saldo))
+    End Sub
+
+End Class
