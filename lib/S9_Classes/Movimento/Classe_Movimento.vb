@@ -28,6 +28,7 @@ Public MustInherit Class Classe_Movimento
     Private _Controlador_Vendedor_1 As Classe_Funcionarios
     Private _Controlador_Vendedor_2 As Classe_Funcionarios
     Private _Controlador_Documentos_Fiscais As Classe_Movimento_Documentos_Fiscais
+    Private _Controlador_DAV As Classe_Movimento_DAV
 
     Public Event Gravacao_Concluida(Erro As Exception)
     Public Event Concluiu_Acha1_Operacao()
@@ -115,6 +116,17 @@ Public MustInherit Class Classe_Movimento
         Get
             If _Controlador_Documentos_Fiscais Is Nothing Then _Controlador_Documentos_Fiscais = New Classe_Movimento_Documentos_Fiscais
             Return _Controlador_Documentos_Fiscais
+        End Get
+    End Property
+
+    ''' <summary>The DAV-OS data of the movement, read on first use and written with it.</summary>
+    Public ReadOnly Property Controlador_DAV As Classe_Movimento_DAV
+        Get
+            If _Controlador_DAV Is Nothing Then
+                _Controlador_DAV = New Classe_Movimento_DAV
+                _Controlador_DAV.Pesquisar(If(Linha Is Nothing, 0, Linha.Ordem))
+            End If
+            Return _Controlador_DAV
         End Get
     End Property
 
@@ -304,6 +316,7 @@ Public MustInherit Class Classe_Movimento
         MyBase.Nova_Linha()
         If Ambiente.Filial_Atual.Instancia IsNot Nothing Then Linha.Ordem_Filial = CInt(Ambiente.Filial_Atual.Instancia.Ordem)
         Linha.Data = Date.Today
+        _Controlador_DAV = Nothing
         Linha.Tipo_Operacao = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Entrada_Saida_Enum))
         Controlador_Itens.Controlador_Movimento = Me
         Controlador_Itens.Inicia_Lista_Editavel()
@@ -313,6 +326,7 @@ Public MustInherit Class Classe_Movimento
     ''' <summary>Reads the movement with its items.</summary>
     Public Overrides Function Acha1(Ordem As Long, Optional Incluir As String() = Nothing, Optional Novo_Contexto As Boolean = False) As Boolean
         If Not MyBase.Acha1(Ordem, Incluir, Novo_Contexto) Then Return False
+        _Controlador_DAV = Nothing
         Controlador_Itens.Controlador_Movimento = Me
         Controlador_Itens.Pesquisar()
         If Linha.Ordem_Filial <> 0 AndAlso Controlador_Operacoes IsNot Nothing Then RaiseEvent Concluiu_Acha1_Operacao()
@@ -336,6 +350,7 @@ Public MustInherit Class Classe_Movimento
             Controlador_Itens.Preparar_Gravacao(Contexto_Linha, Linha.Ordem)
             MyBase.Gravar_Linha()
             If _Controlador_Documentos_Fiscais IsNot Nothing Then _Controlador_Documentos_Fiscais.Gravar_Nota_Consumidor(Linha.Ordem)
+            If _Controlador_DAV IsNot Nothing Then _Controlador_DAV.Gravar(Linha.Ordem)
             Movimento_Alterado = False
         Catch ex As Exception
             RaiseEvent Gravacao_Concluida(ex)

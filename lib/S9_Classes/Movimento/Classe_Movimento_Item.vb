@@ -266,6 +266,45 @@ Public MustInherit Class Classe_Movimento_Item
     End Sub
 #End Region
 
+#Region "Copiar impostos"
+    ''' <summary>Gives every product of the movement the ICMS CST (or CSOSN) given.</summary>
+    Public Sub Copiar_CST_ICMS(CST As String)
+        For Each Item In Lista_Produtos_Sem_Excluidos
+            Item.Linha_Banco_Dados.ICMS_CST_CSOSN = CST
+        Next
+    End Sub
+
+    ''' <summary>Gives every product of the movement the IPI CST given.</summary>
+    Public Sub Copiar_CST_IPI(CST As String)
+        For Each Item In Lista_Produtos_Sem_Excluidos
+            Item.Linha_Banco_Dados.IPI_CST = CST
+        Next
+    End Sub
+
+    ''' <summary>Gives every item of the movement the PIS/COFINS CST given.</summary>
+    Public Sub Copiar_CST_PIS_COFINS(CST As String)
+        For Each Item In Lista_Sem_Excluidos
+            Item.Linha_Banco_Dados.PIS_COFINS_CST = CST
+        Next
+    End Sub
+
+    ''' <summary>Gives every product of the movement the note CFOP given (its Ordem).</summary>
+    Public Sub Copiar_CFOP_Prod_NF(Ordem_CFOP As Integer)
+        For Each Item In Lista_Produtos_Sem_Excluidos
+            Item.Detalhe_CFOP_Prod_NF.Valor_Salvar = Ordem_CFOP
+            Item.Linha_Banco_Dados.Ordem_CFOP_Prod_NF = Ordem_CFOP
+        Next
+    End Sub
+
+    ''' <summary>Gives every service of the movement the note CFOP given (its Ordem).</summary>
+    Public Sub Copiar_CFOP_Serv_NF(Ordem_CFOP As Integer)
+        For Each Item In Lista_Servicos_Sem_Excluidos
+            Item.Detalhe_CFOP_Serv_NF.Valor_Salvar = Ordem_CFOP
+            Item.Linha_Banco_Dados.Ordem_CFOP_Serv_NF = Ordem_CFOP
+        Next
+    End Sub
+#End Region
+
 #Region "Banco de dados"
     ''' <summary>Reads the items of the movement (Controlador_Movimento.Linha) in line order.</summary>
     Public Sub Pesquisar()
