@@ -1,0 +1,28 @@
+Imports S9_Ambiente.Enumerador
+Imports S9_Classes
+Imports Xunit
+
+Public Class Operacoes_Testes
+
+    <Fact>
+    Public Sub Proximo_codigo_segue_o_maior_e_depois_do_maximo_usa_o_menor_livre()
+        Assert.Equal(1L, Classe_Operacoes.Proximo_Codigo_Livre({}, 999))
+        Assert.Equal(8L, Classe_Operacoes.Proximo_Codigo_Livre({"3", "7", "x", Nothing}, 999))
+        Assert.Equal(2L, Classe_Operacoes.Proximo_Codigo_Livre({"1", "3"}, 3))
+        Assert.Equal(0L, Classe_Operacoes.Proximo_Codigo_Livre({"1", "2", "3"}, 3))
+    End Sub
+
+    <Fact>
+    Public Sub Orcamento_nao_movimenta_financeiro_nem_estoque_e_pedido_de_compra_nao_movimenta_estoque()
+        Dim Orcamento = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Operacao_Saida.Orcamento))
+        Dim Pedido_Compra = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Operacao_Entrada.Pedido_Compra))
+        Dim Venda = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Operacao_Saida.Venda))
+
+        Assert.Equal("Saida_Financeiro", Classe_Operacoes.Erro_Movimentacao(Tipos_Operacao.Saida, Orcamento, True, True))
+        Assert.Equal("Saida_Estoque", Classe_Operacoes.Erro_Movimentacao(Tipos_Operacao.Saida, Orcamento, False, True))
+        Assert.Equal("", Classe_Operacoes.Erro_Movimentacao(Tipos_Operacao.Saida, Venda, True, True))
+        Assert.Equal("Entrada_Estoque", Classe_Operacoes.Erro_Movimentacao(Tipos_Operacao.Entrada, Pedido_Compra, False, True))
+        Assert.Equal("", Classe_Operacoes.Erro_Movimentacao(Tipos_Operacao.Entrada, Pedido_Compra, True, False))
+    End Sub
+
+End Class
