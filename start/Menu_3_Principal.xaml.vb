@@ -50,6 +50,7 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Cadastros, "Apagar Tabela de Preço", "Apagar_Tabela_Preco", Function() New Tela_Apagar_Tabela_Preco)
         Entrada(Menu_Principal.Cadastros, "Inativar Clientes", "Inativar_Clientes", Function() New Tela_Rotina_Inativar_Cliente)
         Entrada(Menu_Principal.Cadastros, "Plano de Contas Nível 1", "Plano_Contas1", Function() New Tela_Plano_Contas_Nivel1_Basico)
+        Entrada(SubMenu_Cad_ProdServ, "Alterar Dados", "Alterar_Dados", Function() New Tela_ProdServ_Alteracoes)
 
         Dim Item_Informacoes As New JaltaRioMenu_Principal_Item With {.Header = "Informações"}
         AddHandler Item_Informacoes.Click, Sub() Menu_Principal.Exibindo_Informacoes = True

@@ -16,6 +16,96 @@ Public Class Prod_Serv
         End Set
     End Property
 
+    Private _Ordem_Classe As Integer
+    Public Property Ordem_Classe As Integer
+        Get
+            Return _Ordem_Classe
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Classe, value)
+        End Set
+    End Property
+
+    Private _Ordem_Subclasse As Integer
+    Public Property Ordem_Subclasse As Integer
+        Get
+            Return _Ordem_Subclasse
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Subclasse, value)
+        End Set
+    End Property
+
+    Private _Ordem_Grupo As Integer
+    Public Property Ordem_Grupo As Integer
+        Get
+            Return _Ordem_Grupo
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Grupo, value)
+        End Set
+    End Property
+
+    Private _Ordem_Familia As Integer
+    Public Property Ordem_Familia As Integer
+        Get
+            Return _Ordem_Familia
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Familia, value)
+        End Set
+    End Property
+
+    Private _Ordem_Fabricante As Integer
+    Public Property Ordem_Fabricante As Integer
+        Get
+            Return _Ordem_Fabricante
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Fabricante, value)
+        End Set
+    End Property
+
+    Private _Ordem_NCM As Integer
+    Public Property Ordem_NCM As Integer
+        Get
+            Return _Ordem_NCM
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_NCM, value)
+        End Set
+    End Property
+
+    Private _Ordem_Classe_Imposto_Saida As Integer
+    Public Property Ordem_Classe_Imposto_Saida As Integer
+        Get
+            Return _Ordem_Classe_Imposto_Saida
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Classe_Imposto_Saida, value)
+        End Set
+    End Property
+
+    Private _Ordem_Classe_Imposto_Entrada As Integer
+    Public Property Ordem_Classe_Imposto_Entrada As Integer
+        Get
+            Return _Ordem_Classe_Imposto_Entrada
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Classe_Imposto_Entrada, value)
+        End Set
+    End Property
+
+    Private _Perc_Lucro As Decimal
+    Public Property Perc_Lucro As Decimal
+        Get
+            Return _Perc_Lucro
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Perc_Lucro, value)
+        End Set
+    End Property
+
     Private _Bloqueado_Movimento As Boolean
     Public Property Bloqueado_Movimento As Boolean
         Get
