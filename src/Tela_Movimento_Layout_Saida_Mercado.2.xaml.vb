@@ -549,9 +549,33 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
 #Region " Copiar Saídas "
 
+    ''' <summary>
+    ''' Copies the sale into a new one of the chosen operation, as the sale screen does: Orcamento keeps the
+    ''' quote and makes the sale from it; a failure is shown, a copy is logged.
+    ''' </summary>
     Private Async Function Copia_Saida(ByVal Ordem_Nova_Operacao As Integer, Optional Orcamento As Boolean = False, Optional Apagar_Orcamento As Boolean = False) As Task
-
+        Dim Operacao As Operacoes
+        Using DB = S9DbContext.Conectar_S9_Real()
+            Operacao = DB.Set(Of Operacoes)().FirstOrDefault(Function(O) O.Ordem = Ordem_Nova_Operacao)
+        End Using
+        Dim Gera_Log = Controlador_Movimento.Linha.Efetivado_Financeiro
+        Dim Status As IdealStatus = Await Controlador_Movimento.Efetua_Copia_Saida(Operacao, Orcamento, Apagar_Orcamento)
+        If Status IsNot Nothing Then
+            Exibir_Dialogo("Atenção", Status.Mensagem, Retorna_Objeto_Foco_Aba_Atual())
+            Exit Function
+        End If
+        If Orcamento Then
+            Grava_Log_V2(Util.Log.Enum.Acao_GRAVACAO_DESTINO.Criar_Novo_Registro, "Clicou em " & Operacao.Descricao, Gera_Log)
+        Else
+            Grava_Log_V2(Util.Log.Enum.Acao_INTERMEDIARIO.Operacao_Acontece_No_Registro_Que_Ja_Existe, "Clicou em copiar movimento.", Gera_Log)
+        End If
     End Function
+
+    ''' <summary>The copy button's operation choice copies the sale into that operation.</summary>
+    Private Async Sub OnOperacaoSelected(Operacao As Operacoes)
+        If Operacao Is Nothing Then Exit Sub
+        Await Copia_Saida(Operacao.Ordem)
+    End Sub
 
 #End Region
 

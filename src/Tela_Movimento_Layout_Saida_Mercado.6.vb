@@ -235,30 +235,17 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
     ''' <summary>Executa a transformação de um orçamento.</summary>
     Private Async Sub Executa_Transforma_Orcamento_Saida(ByVal Operacao As Operacoes)
-        Dim erro_gravacao$
-        ' The automatic situation comes from the Nfe_Entrada setting and is passed unchanged to
-        ' Gravar_Async.
-        Dim situacao_movimento_automatica = Ambiente.Configuracoes.Movimento.Automatico.Nfe_Entrada.Situacao.Valor
-
         'Limpar número do documento Venda em Aguardando (A Transformar Orçamento em Aguardando)
         If Operacao.Orcamento_Muda_Saldo = Finalizadoras.Ag_Aguardando Then
-            ' This runs before Gravar_Async, so the sale saved in waiting state carries no
+            ' This runs before the copy, so the sale made in waiting state carries no
             ' document number. Documento_Lancar_Nota is copied from the field just cleared, so
             ' both end up empty.
             Controlador_Movimento.Linha.Documento = ""
             Controlador_Movimento.Linha.Documento_Lancar_Nota = Controlador_Movimento.Linha.Documento
         End If
 
-        ' A True result can still carry a message in erro_gravacao, which is then shown as a
-        ' warning. On False nothing more happens here. Because this is an Async Sub, exceptions
-        ' from Gravar_Async are not returned to the caller.
-        If Await Gravar_Async(erro_gravacao, False, situacao_movimento_automatica, Operacao) Then
-            If Not String.IsNullOrEmpty(erro_gravacao) Then
-                Exibir_Dialogo("Atenção", erro_gravacao, Retorna_Objeto_Foco_Aba_Atual())
-            End If
-        Else
-            Exit Sub
-        End If
+        ' The sale is made from the quote as the sale screen does it (Copia_Saida).
+        Await Copia_Saida(Operacao.Ordem)
     End Sub
 
 #End Region
@@ -290,18 +277,9 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
     ''' <summary>Grava a nova venda mantendo o orçamento.</summary>
     Private Async Sub Executa_Mantem_Orcamento_Cria_Venda(ByVal Operacao As Operacoes)
-        Dim erro_gravacao$
-        Dim situacao_movimento_automatica = Ambiente.Configuracoes.Movimento.Automatico.Nfe_Entrada.Situacao.Valor
-
         ' Unlike the transform path, the document number is not cleared here, so the saved quote
-        ' keeps its own fields.
-        If Await Gravar_Async(erro_gravacao, False, situacao_movimento_automatica, Operacao) Then
-            If Not String.IsNullOrEmpty(erro_gravacao) Then
-                Exibir_Dialogo("Atenção", erro_gravacao, Retorna_Objeto_Foco_Aba_Atual())
-            End If
-        Else
-            Exit Sub
-        End If
+        ' keeps its own fields; Orcamento:=True keeps the quote and creates the sale from it.
+        Await Copia_Saida(Operacao.Ordem, Orcamento:=True)
     End Sub
 
 #End Region
