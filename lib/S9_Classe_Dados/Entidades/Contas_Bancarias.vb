@@ -46,4 +46,121 @@ Public Class Contas_Bancarias
         End Set
     End Property
 
+    ''' <summary>The bank of the account (Bancos); its code chooses the slip layout.</summary>
+    Private _Ordem_Banco As Integer
+    Public Property Ordem_Banco As Integer
+        Get
+            Return _Ordem_Banco
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Banco, value)
+        End Set
+    End Property
+
+    Private _Agencia As String
+    Public Property Agencia As String
+        Get
+            Return _Agencia
+        End Get
+        Set(value As String)
+            SetProperty(_Agencia, value)
+        End Set
+    End Property
+
+    Private _Numero_Conta As String
+    Public Property Numero_Conta As String
+        Get
+            Return _Numero_Conta
+        End Get
+        Set(value As String)
+            SetProperty(_Numero_Conta, value)
+        End Set
+    End Property
+
+    ''' <summary>Slips of receivables are issued on this account.</summary>
+    Private _Cliente_Gera_Boleto As Boolean
+    Public Property Cliente_Gera_Boleto As Boolean
+        Get
+            Return _Cliente_Gera_Boleto
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Cliente_Gera_Boleto, value)
+        End Set
+    End Property
+
+    ''' <summary>The slip wallet at the bank.</summary>
+    Private _Carteira As String
+    Public Property Carteira As String
+        Get
+            Return _Carteira
+        End Get
+        Set(value As String)
+            SetProperty(_Carteira, value)
+        End Set
+    End Property
+
+    ''' <summary>The company's code at the bank, printed and put in the barcode.</summary>
+    Private _Codigo_Beneficiario As String
+    Public Property Codigo_Beneficiario As String
+        Get
+            Return _Codigo_Beneficiario
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_Beneficiario, value)
+        End Set
+    End Property
+
+    ''' <summary>The last our number given to a slip of this account.</summary>
+    Private _Nosso_Numero As String
+    Public Property Nosso_Numero As String
+        Get
+            Return _Nosso_Numero
+        End Get
+        Set(value As String)
+            SetProperty(_Nosso_Numero, value)
+        End Set
+    End Property
+
+    Private _Especie_Documento As String
+    Public Property Especie_Documento As String
+        Get
+            Return _Especie_Documento
+        End Get
+        Set(value As String)
+            SetProperty(_Especie_Documento, value)
+        End Set
+    End Property
+
+    Private _Local_Pagamento As String
+    Public Property Local_Pagamento As String
+        Get
+            Return _Local_Pagamento
+        End Get
+        Set(value As String)
+            SetProperty(_Local_Pagamento, value)
+        End Set
+    End Property
+
+    ''' <summary>Text for the payer printed on every slip.</summary>
+    Private _Texto_Demonstrativo As String
+    Public Property Texto_Demonstrativo As String
+        Get
+            Return _Texto_Demonstrativo
+        End Get
+        Set(value As String)
+            SetProperty(_Texto_Demonstrativo, value)
+        End Set
+    End Property
+
+    ''' <summary>Instructions to the bank's cashier printed on every slip.</summary>
+    Private _Texto_Instrucao As String
+    Public Property Texto_Instrucao As String
+        Get
+            Return _Texto_Instrucao
+        End Get
+        Set(value As String)
+            SetProperty(_Texto_Instrucao, value)
+        End Set
+    End Property
+
 End Class

@@ -497,4 +497,15 @@ Public Class Financeiro_Contas
         End Set
     End Property
 
+    ''' <summary>The slip's our number at the bank, given when its first slip is generated.</summary>
+    Private _Nosso_Numero As String
+    Public Property Nosso_Numero As String
+        Get
+            Return _Nosso_Numero
+        End Get
+        Set(value As String)
+            SetProperty(_Nosso_Numero, value)
+        End Set
+    End Property
+
 End Class
