@@ -300,7 +300,7 @@ Public Class Tela_Manutencao_Series
             Comp = B_Reiniciar
         End If
 
-        Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", Msg, , , , , , ,
+        Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", Msg,
             Tamanho:=Tamanhos_Dialogo_Modal.Medio, Componente_Origem:=Comp, Alinhamento_Texto:=TextAlignment.Center)
 
         ' After a successful save, the controller, the series detail, the new series text and the

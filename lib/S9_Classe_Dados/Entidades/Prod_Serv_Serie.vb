@@ -26,4 +26,24 @@ Public Class Prod_Serv_Serie
         End Set
     End Property
 
+    Private _Serie As String
+    Public Property Serie As String
+        Get
+            Return _Serie
+        End Get
+        Set(value As String)
+            SetProperty(_Serie, value)
+        End Set
+    End Property
+
+    Private _Disponivel As Boolean = True
+    Public Property Disponivel As Boolean
+        Get
+            Return _Disponivel
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Disponivel, value)
+        End Set
+    End Property
+
 End Class
