@@ -355,4 +355,46 @@ Public Module Modulo_Movimento_Saida
         storyBoard.Begin()
     End Sub
 
+    ''' <summary>
+    ''' Prints the invoices (duplicatas) of the sale: its receivables, made by the settlements of the
+    ''' movement, one per page with the branch in the header, as the loose receipt's installments print
+    ''' them (the billing address when the customer has one). Nothing to print is told.
+    ''' </summary>
+    Public Sub Emitir_Faturas(Tela As Object, Controlador_Movimento As Classe_Movimento)
+        Dim Ordem_Movimento As Integer = Controlador_Movimento.Linha.Ordem
+        Dim Receber As String = CStr(Ler_Codigo(Financeiro.Pagar_Receber.Receber))
+        Dim Contas As List(Of View_Financeiro_Contas_Busca)
+        Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+            Dim Ordens = (From F In Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)()
+                          Join C In Contexto.Set(Of Financeiro_Contas)() On C.Ordem_Formas_Recebimento_Pagamento_Origem Equals F.Ordem
+                          Where F.Ordem_Movimento = Ordem_Movimento AndAlso C.Pagar_Receber = Receber
+                          Select C.Ordem).ToList()
+            Contas = (From C In Contexto.Set(Of View_Financeiro_Contas_Busca)() Where Ordens.Contains(C.Ordem) Order By C.Data_Vencimento Select C).ToList()
+        End Using
+        If Contas.Count = 0 Then
+            Tela.Exibir_Dialogo("Atenção", "Esta " & Controlador_Movimento.Entrada_Saida_Minusculo & " não tem contas a receber para emitir faturas.", Tela.Retorna_Objeto_Foco_Aba_Atual(), False, Nothing)
+            Exit Sub
+        End If
+
+        Dim Filial = Ambiente.Filial_Atual.Instancia
+        Dim Rel As New Relatorio_Emissao_Duplicata
+        Rel.empresa.Text = Ambiente.Sistema.Nome_Empresa
+        Rel.Endereco_Filial.Text = Filial.Endereco & ", " & Filial.Numero
+        Rel.Cidade_Estado.Text = Filial.Cidade & "/" & Filial.UF
+        Rel.Cnpj_Filial.Text = Filial.CNPJ
+        Rel.Fone.Text = Filial.Telefone
+        Rel.Inscricao.Text = Filial.Inscricao_Estadual
+        Rel.data.Text = Date.Today
+        If Not String.IsNullOrWhiteSpace(Contas(0).Cidade_Cli_For_Cob) Then
+            Rel.Endereco_Cli_For.DataField = "Endereco_Cli_For_Cob"
+            Rel.Municipio_Cli_For.DataField = "Cidade_Cli_For_Cob"
+            Rel.UF_Cli_For.DataField = "UF_Cli_For_Cob"
+            Rel.Cep_Cli_For.DataField = "Cep_Cli_For_Cob"
+            Rel.Praca_Pagto.DataField = "Cidade_Cli_For_Cob"
+        End If
+        Relatorio.Aplica_Imagem(Rel.Imagem, Rel.Imagem.Location, Rel.Imagem.Size)
+        Relatorio.Abrir(Contas, Rel, False, Nothing, Nothing, "Faturas", False)
+    End Sub
+
+
 End Module

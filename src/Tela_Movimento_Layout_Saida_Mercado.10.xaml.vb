@@ -1113,6 +1113,18 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
         Exibir_Tela(_UC_Observacoes_Carne, Containers(0), Containers(1))
     End Sub
 
+    ''' <summary>
+    ''' Invoices print as on the sale screens: a saved sale and the print rule, then its receivables.
+    ''' </summary>
+    Public Sub B_Imprimir_Faturas_MouseUp()
+        If Controlador_Movimento.Linha_Nova Then
+            Exibir_Dialogo("Atenção", "Encontre ou grave uma " & Controlador_Movimento.Entrada_Saida_Minusculo & ".", Retorna_Objeto_Foco_Aba_Atual(), False, Nothing)
+            Exit Sub
+        End If
+        If Not Permitir_Impressao() Then Exit Sub
+        Modulo_Movimento_Saida.Emitir_Faturas(Me, Controlador_Movimento)
+    End Sub
+
     Public Sub B_Folha_Despacho_MouseUP()
         If Controlador_Movimento.Linha_Nova Then
             Exibir_Dialogo("Atenção", "Encontre ou grave uma " & Controlador_Movimento.Entrada_Saida_Minusculo & ".", Retorna_Objeto_Foco_Aba_Atual(), False, Nothing)

@@ -245,6 +245,11 @@ Partial Public Class Tela_Movimento_Saida
         If Me.Controlador_Movimento.Configuracoes_Movimento.CONFIRMAR_ENDERECO_ENTREGA Then Me.Aumentar_Aba(Abas_Movimento.Entrega, False)
     End Sub
 
+    ''' <summary>The sale's invoices print from its receivables (Modulo_Movimento_Saida).</summary>
+    Protected Overrides Sub Emitir_Faturas()
+        Modulo_Movimento_Saida.Emitir_Faturas(Me, Controlador_Movimento)
+    End Sub
+
     Protected Overrides Function Permitir_Impressao() As Boolean
 
         ' Printing is blocked when either stock or financial has been reversed, not only when both
