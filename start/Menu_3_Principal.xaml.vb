@@ -78,6 +78,8 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Vendas Diárias em Várias Filiais", "Relatorio_Vendas_Diarias_Varias_Filiais", Function() New Tela_Rel_Vendas_Diarias_Varias_Filiais)
         Entrada(SubMenu_Relatorios, "Caixa", "Relatorio_Caixa", Function() New Tela_Rel_Caixa)
         Entrada(SubMenu_Relatorios, "Saldos dos Caixas", "Relatorio_Saldos_Caixas", Function() New Tela_Rel_Saldo_Caixas)
+        Entrada(SubMenu_Relatorios, "Vendas por Tipo de Recebimento", "Relatorio_Vendas_Tipo_Recebimento", Function() New Tela_Rel_Vendas_Tipo_Recebimento)
+        Entrada(SubMenu_Relatorios, "CF-e Emitidos (SAT)", "Relatorio_SAT_CFe_Emitidos", Function() New Tela_Relatorio_SAT_CFe_Emitidos)
     End Sub
 
     Private Shared Function Controlador_Geral() As S9_Classes.Classe_Geral
