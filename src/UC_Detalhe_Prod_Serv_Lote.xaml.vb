@@ -367,11 +367,12 @@ Public Class ProdServLoteDetail
         ' The search opens pre-filled with the typed batch text. It is limited to batches of this
         ' item's product in the current branch, and by default only to batches with quantity above
         ' zero.
+        Dim Ordem_Filial As Integer = Filial_Atual.Instancia.Ordem
         _Tela_Pesquisa = New Tela_Busca_Basicos(Of View_Prod_Serv_Lotes, View_Prod_Serv_Lotes)(
             Me.Tela_Raiz, Me.Tela_em_Si, "Lotes - Busca", Me.B_Adicionar, Nothing,
             Me.Numero_Lote.Text,
             Function(L) L.Quantidade > 0,
-            Function(L) L.Ordem_Prod_Serv = Me.Item_Atual.Linha_Banco_Dados.Ordem_Prod_Serv And L.Ordem_Filial = Filial_Atual.Instancia.Ordem,
+            Function(L) L.Ordem_Prod_Serv = Me.Item_Atual.Linha_Banco_Dados.Ordem_Prod_Serv And L.Ordem_Filial = Ordem_Filial,
             {"Lote", "Data_Fabricacao", "Data_Validade", "Ordem", "Quantidade"},
             "Lote", Nothing, Nothing,
             New Thickness(5), Nothing, False, False,

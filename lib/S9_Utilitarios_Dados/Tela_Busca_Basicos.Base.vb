@@ -16,6 +16,13 @@ Public MustInherit Class Tela_Busca_Basicos
     Public ReadOnly Property B_Cancelar As New JaltaRioButton
     Public ReadOnly Property Texto_Busca As New JaltaRioTextBox
 
+    ''' <summary>The panel's search text box (Texto_Busca), as the filters of a search call it to search again.</summary>
+    Public ReadOnly Property Buscar As JaltaRioTextBox
+        Get
+            Return Texto_Busca
+        End Get
+    End Property
+
     ''' <summary>Searches again with the current text and filters.</summary>
     Public MustOverride Sub Pesquisar()
 

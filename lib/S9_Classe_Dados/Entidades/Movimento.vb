@@ -627,12 +627,12 @@ Public Class Movimento
         End Set
     End Property
 
-    Private _Observacao_Fiscal_Alterado As String
-    Public Property Observacao_Fiscal_Alterado As String
+    Private _Observacao_Fiscal_Alterado As Boolean
+    Public Property Observacao_Fiscal_Alterado As Boolean
         Get
             Return _Observacao_Fiscal_Alterado
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Observacao_Fiscal_Alterado, value)
         End Set
     End Property

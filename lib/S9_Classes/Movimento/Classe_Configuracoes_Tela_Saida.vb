@@ -11,6 +11,7 @@ Imports S9_Utilitarios_Dados
 ''' </summary>
 Public Class Classe_Configuracoes_Tela_Saida
     Inherits Classe_Configuracoes_Filtros
+    Implements IConfiguracoes_Movimento
 
     Private _Detalhe_Plano_Conta_Troca_Simplificada As Detalhes_Sub_Tabela(Of Plano_Contas3)
 
@@ -42,6 +43,36 @@ Public Class Classe_Configuracoes_Tela_Saida
         End Set
     End Property
 
+
+    ''' <summary>The movement's additional text may be typed freely (TEXTO_ADICIONAL_LIVRE_EDICAO).</summary>
+    Public Property TEXTO_ADICIONAL_LIVRE_EDICAO As Boolean Implements IConfiguracoes_Movimento.Texto_Adicional_Livre_Edicao
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar_Campo(value)
+        End Set
+    End Property
+
+    ''' <summary>Lines may only be added to the movement's additional text (TEXTO_ADICIONAL_SOMENTE_ADICIONAR).</summary>
+    Public Property TEXTO_ADICIONAL_SOMENTE_ADICIONAR As Boolean Implements IConfiguracoes_Movimento.Texto_Adicional_Somente_Adicionar
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar_Campo(value)
+        End Set
+    End Property
+
+    ''' <summary>The movement's additional text may not be changed (TEXTO_ADICIONAL_NAO_PERMITIR).</summary>
+    Public Property TEXTO_ADICIONAL_NAO_PERMITIR As Boolean Implements IConfiguracoes_Movimento.Texto_Adicional_Nao_Permitir
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar_Campo(value)
+        End Set
+    End Property
 
     Private Shared Function Filial_Atual_Ordem() As Integer
         If Ambiente.Filial_Atual.Instancia Is Nothing Then Return 0

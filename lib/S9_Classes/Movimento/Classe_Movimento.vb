@@ -308,6 +308,58 @@ Public MustInherit Class Classe_Movimento
             SetProperty(_Movimento_Alterado, value)
         End Set
     End Property
+
+    ''' <summary>While set, changes to the movement's row do not mark it as changed (Movimento_Alterado).</summary>
+    Public Property Desabilita_Verificador_Movimento_Alterado As Boolean
+
+    ''' <summary>The movement; a change to any of its fields marks it as changed.</summary>
+    Public Overrides Property Linha As Movimento
+        Get
+            Return MyBase.Linha
+        End Get
+        Set(value As Movimento)
+            If MyBase.Linha IsNot Nothing Then RemoveHandler MyBase.Linha.PropertyChanged, AddressOf Linha_Alterada
+            MyBase.Linha = value
+            If value IsNot Nothing Then AddHandler value.PropertyChanged, AddressOf Linha_Alterada
+        End Set
+    End Property
+
+    Private Sub Linha_Alterada(sender As Object, e As ComponentModel.PropertyChangedEventArgs)
+        If Not Desabilita_Verificador_Movimento_Alterado Then Movimento_Alterado = True
+    End Sub
+#End Region
+
+#Region "Tabela de preço e observações"
+    ''' <summary>The price tables the current employee may use in the movement.</summary>
+    Public Overridable ReadOnly Property Tabelas_Preco_Disponiveis As IList
+        Get
+            Dim Ordem_Funcionario = If(Ambiente.Usuario_Atual.Instancia Is Nothing, 0, CInt(Ambiente.Usuario_Atual.Instancia.Ordem))
+            Dim Local = If(Entrada_Saida_Enum = Tipos_Operacao.Entrada, Local_Tabela_Preco.Entrada_de_Itens, Local_Tabela_Preco.Saida_de_Itens)
+            Return S9_Funcoes.Funcoes.Dados.Retorna_Tabelas_Preco_Liberadas(Ordem_Funcionario, Local, False)
+        End Get
+    End Property
+
+    ''' <summary>Refuses a price table that was not chosen or that the employee may not use.</summary>
+    Public Sub Valida_Troca_Tabela(Ordem_Tabela_Preco As Integer)
+        If Ordem_Tabela_Preco = 0 Then Throw New Campo_Obrigatorio_Branco("Nome_Tabela", "Informe a tabela de preço.")
+        Dim Liberadas = Tabelas_Preco_Disponiveis.Cast(Of View_Funcionarios_Tab_Bloqueadas_Tabelas_Preco)()
+        If Not Liberadas.Any(Function(T) T.Ordem = Ordem_Tabela_Preco) Then
+            Throw New Campo_Incorreto("Nome_Tabela", "A tabela de preço escolhida não está liberada para o funcionário.")
+        End If
+    End Sub
+
+    ''' <summary>Writes only the fiscal observations of a written movement.</summary>
+    Public Sub Gravar_Observacoes_Fiscais()
+        If Linha Is Nothing OrElse Linha.Ordem = 0 Then Exit Sub
+        Using Contexto As New S9DbContext(S9DbContext.Conexao)
+            Dim Ordem = Linha.Ordem
+            Dim Gravado = Contexto.Set(Of Movimento)().FirstOrDefault(Function(M) M.Ordem = Ordem)
+            If Gravado Is Nothing Then Exit Sub
+            Gravado.Observacao_Fiscal = Linha.Observacao_Fiscal
+            Gravado.Observacao_Fiscal_Alterado = Linha.Observacao_Fiscal_Alterado
+            Contexto.SaveChanges()
+        End Using
+    End Sub
 #End Region
 
 #Region "Linha"

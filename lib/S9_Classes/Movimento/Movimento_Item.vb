@@ -27,6 +27,7 @@ Public Class Movimento_Item
     Private _Controlador_Prod_Serv As Classe_ProdServ
     Private _Controlador_Movimento_Item_Serie As Classe_Movimento_Item_Serie
     Private _Controlador_Movimento_Item_Lote As Classe_Movimento_Item_Lote
+    Private _Controlador_Prod_Serv_Exportacao As Classe_Movimento_Prod_Serv_Exportacao
     Private _Detalhe_CFOP_Prod_NF As Detalhes_Sub_Tabela(Of CFOP)
     Private _Detalhe_CFOP_Serv_NF As Detalhes_Sub_Tabela(Of CFOP)
 
@@ -291,6 +292,16 @@ Public Class Movimento_Item
             If _Controlador_Movimento_Item_Lote Is Nothing Then _Controlador_Movimento_Item_Lote = New Classe_Movimento_Item_Lote(Me)
             Return _Controlador_Movimento_Item_Lote
         End Get
+    End Property
+
+    ''' <summary>The export data of the item, set by the export information panel on first use.</summary>
+    Public Property Controlador_Prod_Serv_Exportacao As Classe_Movimento_Prod_Serv_Exportacao
+        Get
+            Return _Controlador_Prod_Serv_Exportacao
+        End Get
+        Set(value As Classe_Movimento_Prod_Serv_Exportacao)
+            _Controlador_Prod_Serv_Exportacao = value
+        End Set
     End Property
 
     ''' <summary>The item's CFOP on notes, for a product (Linha_Banco_Dados.Ordem_CFOP_Prod_NF).</summary>
