@@ -1836,8 +1836,7 @@ Public Class Tela_Movimento_Entrada
                               "Para concluir a importação dos itens, certifique-se que os impostos mostrados na tela a seguir estão corretos em relação aos impostos gerados no XML importado.",
                               Me.B_Gravar,
                               False,
-                              Nothing,
-                              {"Ok"}, {"Estilo_Botao_Busca"})
+                              Nothing)
 
             Me.Abrir_Tela_Importar_Xml_Produto_Geral(False, False)
 

@@ -285,10 +285,10 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
                 ' The shown message is fixed text, and this branch is reached for any record
                 ' holding an authorisation or denial protocol. The callback completes the task
                 ' when the dialog closes.
-                Exibir_Dialogo("Atenção", Mensagem, Objeto_Foco:=Nothing, Fechou_Dialogo_CallBack:=Sub() Tarefa_NFCe.SetResult(Nothing))
+                Exibir_Dialogo("Atenção", Mensagem, Retorno_Foco:=Nothing, Callback:=Sub() Tarefa_NFCe.SetResult(Nothing))
             End If
         Catch ex As Exception
-            Exibir_Dialogo("Atenção", ex.Message, Fechou_Dialogo_CallBack:=Sub() Tarefa_NFCe.SetResult(Nothing))
+            Exibir_Dialogo("Atenção", ex.Message, Callback:=Sub() Tarefa_NFCe.SetResult(Nothing))
         End Try
 
         Return Tarefa_NFCe.Task

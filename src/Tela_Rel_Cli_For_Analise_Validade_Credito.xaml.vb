@@ -42,9 +42,8 @@ Public Class Tela_Rel_Cli_For_Analise_Validade_Credito
 
     Private Async Sub btnImprimir_Click() Handles btnImprimir.Click
 
-        'Executar Relatório.
-        S9_Utilitarios_Dados.Relatorio.Executar_Relatorio(
-        RelatorioUtilitario.Imprimir)
+        'Executar Relatório: the search, log and report of the screen's other piece.
+        btnImprimir_Click(btnImprimir, New RoutedEventArgs())
 
     End Sub
 

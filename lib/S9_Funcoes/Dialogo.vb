@@ -41,6 +41,13 @@ Public Class Dialogo
     ''' <summary>The element that gets the focus when the dialog closes.</summary>
     Public Property Retorno_Foco As UIElement
 
+    ''' <summary>The element the dialog came from: the one given to return the focus to, else the one that had it when the dialog opened.</summary>
+    Public ReadOnly Property BOrigem As UIElement
+        Get
+            Return If(Retorno_Foco, TryCast(_Foco_Anterior, UIElement))
+        End Get
+    End Property
+
     Public Property Parametros_Adicionais As Object
 
     ''' <summary>Whether the dialogs play the warning sound when they show an error or an alert.</summary>
