@@ -260,7 +260,7 @@ Public Class Tela_Recebimento_Avulso_Parcelas
         ' The success lambda captures the Boletos variable, not its value. It only sees the
         ' instance if Classe_Gera_Boletos calls it after the constructor returns; a call made
         ' during construction would pass Nothing.
-        Dim Boletos = New Classe_Gera_Boletos(Sub(Erros As List(Of String)) ErrorCallback(Erros),
+        Dim Boletos As New Classe_Gera_Boletos(Sub(Erros As List(Of String)) ErrorCallback(Erros),
                                               Sub() SuccessCallback(Boletos),
                                               Sub(Porcentagem_Concluida As Integer, Posicao_Atual As Integer, Total As Integer) _
                                                   ProgressCallback(Porcentagem_Concluida, Posicao_Atual, Total))
