@@ -198,4 +198,40 @@ Public Class Classe_ProdServ
     End Property
 #End Region
 
+#Region "Abas"
+    Private _Controlador_Fracionamento As Classe_ProdServ_Fracionamento
+
+    ''' <summary>The fractionings of the current product, read when first asked for it.</summary>
+    Public ReadOnly Property Controlador_Fracionamento As Classe_ProdServ_Fracionamento
+        Get
+            Dim Ordem = If(Linha Is Nothing, 0, Linha.Ordem)
+            If _Controlador_Fracionamento Is Nothing OrElse _Controlador_Fracionamento.Ordem_Prod_Serv <> Ordem Then
+                _Controlador_Fracionamento = New Classe_ProdServ_Fracionamento(Ordem)
+                If Ordem <> 0 Then _Controlador_Fracionamento.Pesquisar()
+            End If
+            Return _Controlador_Fracionamento
+        End Get
+    End Property
+
+    Private _Controlador_Promocional As Classe_ProdServ_Promocional
+
+    ''' <summary>The promotional prices of the current product, read when first asked for it.</summary>
+    Public ReadOnly Property Controlador_Promocional As Classe_ProdServ_Promocional
+        Get
+            Dim Ordem = If(Linha Is Nothing, 0, Linha.Ordem)
+            If _Controlador_Promocional Is Nothing OrElse _Controlador_Promocional.Ordem_Prod_Serv <> Ordem Then
+                _Controlador_Promocional = New Classe_ProdServ_Promocional(Ordem)
+                If Ordem <> 0 Then _Controlador_Promocional.Pesquisar()
+            End If
+            Return _Controlador_Promocional
+        End Get
+    End Property
+
+    ''' <summary>Writes the product, and the fractionings taken out of its tab.</summary>
+    Public Overrides Sub Gravar_Linha()
+        MyBase.Gravar_Linha()
+        If _Controlador_Fracionamento IsNot Nothing AndAlso _Controlador_Fracionamento.Ordem_Prod_Serv = Linha.Ordem Then _Controlador_Fracionamento.Gravar_Lista()
+    End Sub
+#End Region
+
 End Class
