@@ -56,4 +56,59 @@ Public Class Configuracoes_Email_Layout
         End Set
     End Property
 
+    Private _Texto_cabecalho As String
+    ''' <summary>The first header text of the e-mail.</summary>
+    Public Property Texto_cabecalho As String
+        Get
+            Return _Texto_cabecalho
+        End Get
+        Set(value As String)
+            SetProperty(_Texto_cabecalho, value)
+        End Set
+    End Property
+
+    Private _Texto_cabecalho2 As String
+    ''' <summary>The second header text of the e-mail.</summary>
+    Public Property Texto_cabecalho2 As String
+        Get
+            Return _Texto_cabecalho2
+        End Get
+        Set(value As String)
+            SetProperty(_Texto_cabecalho2, value)
+        End Set
+    End Property
+
+    Private _Texto_rodape As String
+    ''' <summary>The footer text of the e-mail.</summary>
+    Public Property Texto_rodape As String
+        Get
+            Return _Texto_rodape
+        End Get
+        Set(value As String)
+            SetProperty(_Texto_rodape, value)
+        End Set
+    End Property
+
+    Private _Configuracao_Padrao As Boolean
+    ''' <summary>The layout taken by default for its kind of e-mail (one per kind).</summary>
+    Public Property Configuracao_Padrao As Boolean
+        Get
+            Return _Configuracao_Padrao
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Configuracao_Padrao, value)
+        End Set
+    End Property
+
+    Private _Exibir_Edicao_Layout As Boolean
+    ''' <summary>Whether the sending screen shows the layout for editing before sending.</summary>
+    Public Property Exibir_Edicao_Layout As Boolean
+        Get
+            Return _Exibir_Edicao_Layout
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Exibir_Edicao_Layout, value)
+        End Set
+    End Property
+
 End Class

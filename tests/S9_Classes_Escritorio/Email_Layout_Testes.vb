@@ -1,0 +1,20 @@
+Imports S9_Ambiente
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports S9_Excecao.Excecoes.Validacao
+Imports Xunit
+
+Public Class Email_Layout_Testes
+
+    <Fact>
+    Public Sub Layout_De_Email_Exige_Tipo_Nome_E_Assunto_E_Guarda_O_Tipo_Pelo_Codigo()
+        Dim Codigo = Classe_Configuracoes_Email_Layout.Codigo_Tipo(Enumerador.Tipo_Tela_Email.DAV_OS)
+        Assert.Equal(CStr(CInt(Enumerador.Tipo_Tela_Email.DAV_OS)), Codigo)
+
+        Assert.Equal("Tela", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Classe_Configuracoes_Email_Layout.Validar(New Configuracoes_Email_Layout With {.Nome_Configuracao = "Padrão", .Assunto = "Pedido"})).Nome_Campo)
+        Assert.Equal("Nome", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Classe_Configuracoes_Email_Layout.Validar(New Configuracoes_Email_Layout With {.Codigo_Configuracao = Codigo, .Nome_Configuracao = " ", .Assunto = "Pedido"})).Nome_Campo)
+        Assert.Equal("Assunto", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Classe_Configuracoes_Email_Layout.Validar(New Configuracoes_Email_Layout With {.Codigo_Configuracao = Codigo, .Nome_Configuracao = "Padrão"})).Nome_Campo)
+        Classe_Configuracoes_Email_Layout.Validar(New Configuracoes_Email_Layout With {.Codigo_Configuracao = Codigo, .Nome_Configuracao = "Padrão", .Assunto = "Pedido"})
+    End Sub
+
+End Class
