@@ -13,6 +13,7 @@ Public Class Classe_Movimento_Entrega
     Private ReadOnly _Controlador_Movimento As Classe_Movimento
     Private _Detalhe_Transportadora As Detalhes_Sub_Tabela(Of Cli_For)
     Private _Transporte_Selecionado As Object
+    Private _Controlador_Volumes As Classe_Entrega_Volumes
 
     Public Event Pesquisas_Concluidas()
 
@@ -36,6 +37,17 @@ Public Class Classe_Movimento_Entrega
                     Sub() If Linha IsNot Nothing Then Linha.Ordem_Transportadora = CInt(If(_Detalhe_Transportadora.Valor_Salvar, 0))
             End If
             Return _Detalhe_Transportadora
+        End Get
+    End Property
+
+    ''' <summary>The volumes of the delivery, listed for the movement on first use.</summary>
+    Public ReadOnly Property Controlador_Volumes As Classe_Entrega_Volumes
+        Get
+            If _Controlador_Volumes Is Nothing Then
+                _Controlador_Volumes = New Classe_Entrega_Volumes
+                If _Controlador_Movimento.Linha IsNot Nothing Then _Controlador_Volumes.Pesquisar(_Controlador_Movimento.Linha.Ordem, True)
+            End If
+            Return _Controlador_Volumes
         End Get
     End Property
 

@@ -1,0 +1,24 @@
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports S9_Excecao.Excecoes.Validacao
+Imports Xunit
+
+Public Class Entrega_Volumes_Testes
+
+    <Fact>
+    Public Sub Volume_Pede_Quantidade_E_Peso_Liquido_Ate_O_Bruto()
+        Classe_Entrega_Volumes.Validar(New Movimento_Entrega_Volumes With {.Quantidade = 2, .Peso_Bruto = 10, .Peso_Liquido = 9})
+        Assert.Equal("Quantidade", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Classe_Entrega_Volumes.Validar(New Movimento_Entrega_Volumes)).Nome_Campo)
+        Assert.Throws(Of Campo_Incorreto)(Sub() Classe_Entrega_Volumes.Validar(New Movimento_Entrega_Volumes With {.Quantidade = 1, .Peso_Bruto = 5, .Peso_Liquido = 6}))
+    End Sub
+
+    <Fact>
+    Public Sub Lacre_Pede_Numero_Que_O_Volume_Ainda_Nao_Tem()
+        Dim Existente As New Movimento_Entrega_Volumes_Lacres With {.Ordem = 7, .Numero_Lacre = "A10"}
+        Classe_Entrega_Lacres.Validar(New Movimento_Entrega_Volumes_Lacres With {.Numero_Lacre = "A11"}, {Existente})
+        Classe_Entrega_Lacres.Validar(Existente, {Existente})
+        Assert.Equal("N° do Lacre", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Classe_Entrega_Lacres.Validar(New Movimento_Entrega_Volumes_Lacres, {Existente})).Nome_Campo)
+        Assert.Throws(Of Campo_Incorreto)(Sub() Classe_Entrega_Lacres.Validar(New Movimento_Entrega_Volumes_Lacres With {.Numero_Lacre = " a10 "}, {Existente}))
+    End Sub
+
+End Class
