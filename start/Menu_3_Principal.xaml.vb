@@ -77,6 +77,7 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Resumo Geral", "Relatorio_Resumo_Geral", Function() New Tela_Rel_Resumo_Geral)
         Entrada(SubMenu_Relatorios, "Vendas em Várias Filiais", "Relatorio_Vendas_Varias_Filiais", Function() New Tela_Rel_Vendas_Varias_Filiais)
         Entrada(SubMenu_Relatorios, "Vendas Diárias em Várias Filiais", "Relatorio_Vendas_Diarias_Varias_Filiais", Function() New Tela_Rel_Vendas_Diarias_Varias_Filiais)
+        Entrada(SubMenu_Relatorios, "Vendas por Área", "Relatorio_Vendas_Por_Area", Function() New Tela_Rel_Vendas_por_Area)
         Entrada(SubMenu_Relatorios, "Caixa", "Relatorio_Caixa", Function() New Tela_Rel_Caixa)
         Entrada(SubMenu_Relatorios, "Saldos dos Caixas", "Relatorio_Saldos_Caixas", Function() New Tela_Rel_Saldo_Caixas)
         Entrada(SubMenu_Relatorios, "Vendas por Tipo de Recebimento", "Relatorio_Vendas_Tipo_Recebimento", Function() New Tela_Rel_Vendas_Tipo_Recebimento)
