@@ -6,10 +6,10 @@ Public Class Operacoes_Testes
 
     <Fact>
     Public Sub Proximo_codigo_segue_o_maior_e_depois_do_maximo_usa_o_menor_livre()
-        Assert.Equal(1L, Classe_Operacoes.Proximo_Codigo_Livre({}, 999))
-        Assert.Equal(8L, Classe_Operacoes.Proximo_Codigo_Livre({"3", "7", "x", Nothing}, 999))
-        Assert.Equal(2L, Classe_Operacoes.Proximo_Codigo_Livre({"1", "3"}, 3))
-        Assert.Equal(0L, Classe_Operacoes.Proximo_Codigo_Livre({"1", "2", "3"}, 3))
+        Assert.Equal(1L, Proximo_Codigo_Tabela.Livre({}, 999))
+        Assert.Equal(8L, Proximo_Codigo_Tabela.Livre({"3", "7", "x", Nothing}, 999))
+        Assert.Equal(2L, Proximo_Codigo_Tabela.Livre({"1", "3"}, 3))
+        Assert.Equal(0L, Proximo_Codigo_Tabela.Livre({"1", "2", "3"}, 3))
     End Sub
 
     <Fact>

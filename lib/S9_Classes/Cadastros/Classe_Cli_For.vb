@@ -109,6 +109,43 @@ Public Class Classe_Cli_For
     ''' <summary>Why the last search by code found nothing ("" when it found the row).</summary>
     Public Property Mensagem_Erro_Busca As String = ""
 
+    Private _Controlador_Fotos As Classe_Cli_For_Fotos
+
+    ''' <summary>The photo of the row (Acha_Foto_CliFor reads it).</summary>
+    Public ReadOnly Property Controlador_Fotos As Classe_Cli_For_Fotos
+        Get
+            If _Controlador_Fotos Is Nothing Then _Controlador_Fotos = New Classe_Cli_For_Fotos
+            Return _Controlador_Fotos
+        End Get
+    End Property
+
+    ''' <summary>Writes Imagem (JPEG as base 64 text) as the photo of the saved row.</summary>
+    Public Sub Gravar_Foto(Imagem As String)
+        If Linha Is Nothing OrElse Linha.Ordem = 0 Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Incorreto("Foto", "Grave o cadastro antes de incluir a foto.")
+        If Controlador_Fotos.Linha Is Nothing OrElse Controlador_Fotos.Linha.Ordem_Cli_For <> Linha.Ordem Then Controlador_Fotos.Acha_Foto_CliFor(Linha.Ordem)
+        Controlador_Fotos.Linha.Foto = Imagem
+        Controlador_Fotos.Gravar(Linha.Ordem)
+    End Sub
+
+    ''' <summary>Writes the row, and its photo when it was read or changed.</summary>
+    Public Overrides Sub Gravar_Linha()
+        MyBase.Gravar_Linha()
+        If _Controlador_Fotos IsNot Nothing AndAlso _Controlador_Fotos.Linha IsNot Nothing AndAlso (_Controlador_Fotos.Linha.Ordem <> 0 OrElse Not String.IsNullOrEmpty(_Controlador_Fotos.Linha.Foto)) Then
+            _Controlador_Fotos.Gravar(Linha.Ordem)
+        End If
+    End Sub
+
+    Private _Controlador_Documentos_Autorizados_XML As Classe_Documentos_Autorizados_XML
+
+    ''' <summary>Those authorised to download the NF-e XML of the row.</summary>
+    Public ReadOnly Property Controlador_Documentos_Autorizados_XML As Classe_Documentos_Autorizados_XML
+        Get
+            If _Controlador_Documentos_Autorizados_XML Is Nothing Then _Controlador_Documentos_Autorizados_XML = New Classe_Documentos_Autorizados_XML("C")
+            _Controlador_Documentos_Autorizados_XML.Ordem_Origem = If(Linha Is Nothing, 0, Linha.Ordem)
+            Return _Controlador_Documentos_Autorizados_XML
+        End Get
+    End Property
+
 #Region "Filtros"
     Public Property Controlador_Filtro As Classe_Configuracoes_Filtros_Cli_For
         Get

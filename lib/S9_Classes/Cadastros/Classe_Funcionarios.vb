@@ -142,6 +142,47 @@ Public Class Classe_Funcionarios
         Return Codigo_De(Outro_Com(Function(F) F.Apelido = Texto))
     End Function
 
+    ''' <summary>Reads the active employee of key Ordem for a movement (seller, technician ...).</summary>
+    Public Function Acha1_Movimento_Ordem(Ordem As Integer) As Boolean
+        Return Acha1(Function(F) F.Ordem = Ordem AndAlso Not F.Inativo, Nothing, True)
+    End Function
+
+    ''' <summary>Reads the active employee of code Codigo for a movement.</summary>
+    Public Function Acha1_Movimento_Codigo(Codigo As Object) As Boolean
+        Dim Texto = Convert.ToString(Codigo).Trim()
+        If Texto = "" Then Return False
+        Return Acha1(Function(F) F.Codigo = Texto AndAlso Not F.Inativo, Nothing, True)
+    End Function
+
+    ''' <summary>Reads the employee of code Codigo, active or not.</summary>
+    Public Function Acha1_Por_Codigo(Codigo As Object) As Boolean
+        Dim Texto = Convert.ToString(Codigo).Trim()
+        If Texto = "" Then Return False
+        Return Acha1(Function(F) F.Codigo = Texto, Nothing, True)
+    End Function
+
+    ''' <summary>Reads the employee of key Ordem afresh, to change the password.</summary>
+    Public Function Acha1_Troca_Senha(Ordem As Integer) As Boolean
+        If Not Acha1(Function(F) F.Ordem = Ordem, Nothing, True) Then Throw New InvalidOperationException("Funcionário não encontrado.")
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Gives the row the next free code of Campo up to Maximo among the employees that meet
+    ''' Condicao (a condition of the table Funcionarios, e.g. the code range allowed; "": all);
+    ''' Por_Filial counts only those of the branch Ordem_Filial (field Campo_Filial). Throws
+    ''' Campo_Incorreto when every code up to Maximo is taken.
+    ''' </summary>
+    Public Function Proximo_Codigo(Maximo As Long, Campo As String, Por_Filial As Boolean, Ordem_Filial As Integer, Campo_Filial As String, Condicao As String, Preencher_Zeros As Boolean) As Long
+        Dim Codigo As Long
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Codigo = Proximo_Codigo_Tabela.Calcular(Contexto, "Funcionarios", Maximo, Campo, Por_Filial, Ordem_Filial, Campo_Filial, Condicao)
+        End Using
+        If Codigo = 0 Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Incorreto("Código", "Não há código livre até " & Maximo & ".")
+        Linha.Codigo = Proximo_Codigo_Tabela.Formatar(Codigo, Maximo, Preencher_Zeros)
+        Return Codigo
+    End Function
+
     Private Function Outro_Com(Condicao As Linq.Expressions.Expression(Of Func(Of Funcionarios, Boolean))) As Funcionarios
         Dim Ordem_Atual = If(Linha Is Nothing, 0, Linha.Ordem)
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)

@@ -224,41 +224,12 @@ Public Class Classe_Operacoes
     ''' the width of Maximo. Throws Campo_Incorreto when every code up to Maximo is taken.
     ''' </summary>
     Public Function Proximo_Codigo(Maximo As Long, Campo As String, Por_Filial As Boolean, Ordem_Filial As Integer, Campo_Filial As String, Condicao As String, Preencher_Zeros As Boolean) As Long
-        Dim Sql = "SELECT CAST(" & Campo & " AS VARCHAR(50)) FROM Operacoes WHERE 1 = 1"
-        If Not String.IsNullOrWhiteSpace(Condicao) Then Sql &= " AND (" & Condicao & ")"
-        Dim Parametros As New List(Of Object)
-        If Por_Filial Then
-            Sql &= " AND " & Campo_Filial & " = @p0"
-            Parametros.Add(New SqlClient.SqlParameter("@p0", Ordem_Filial))
-        End If
-        Dim Usados As List(Of String)
+        Dim Codigo As Long
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
-            Usados = Contexto.Database.SqlQuery(Of String)(Sql, Parametros.ToArray()).ToList()
+            Codigo = Proximo_Codigo_Tabela.Calcular(Contexto, "Operacoes", Maximo, Campo, Por_Filial, Ordem_Filial, Campo_Filial, Condicao)
         End Using
-        Dim Codigo = Proximo_Codigo_Livre(Usados, Maximo)
         If Codigo = 0 Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Incorreto("Código", "Não há código livre até " & Maximo & ".")
-        Linha.Codigo = If(Preencher_Zeros AndAlso Maximo > 0, Codigo.ToString().PadLeft(Maximo.ToString().Length, "0"c), Codigo.ToString())
-        Return Codigo
-    End Function
-
-    ''' <summary>
-    ''' The greatest numeric code of Usados plus one; past Maximo (0: no limit), the lowest free one;
-    ''' 0 when every code up to Maximo is taken.
-    ''' </summary>
-    Public Shared Function Proximo_Codigo_Livre(Usados As IEnumerable(Of String), Maximo As Long) As Long
-        Dim Numeros As New HashSet(Of Long)
-        For Each Texto In Usados
-            Dim Valor As Long
-            If Long.TryParse(If(Texto, "").Trim(), Valor) AndAlso Valor > 0 Then Numeros.Add(Valor)
-        Next
-        Dim Codigo As Long = If(Numeros.Count = 0, 1, Numeros.Max() + 1)
-        If Maximo > 0 AndAlso Codigo > Maximo Then
-            Codigo = 1
-            While Numeros.Contains(Codigo)
-                Codigo += 1
-            End While
-            If Codigo > Maximo Then Return 0
-        End If
+        Linha.Codigo = Proximo_Codigo_Tabela.Formatar(Codigo, Maximo, Preencher_Zeros)
         Return Codigo
     End Function
 #End Region
