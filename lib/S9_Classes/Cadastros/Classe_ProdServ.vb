@@ -227,10 +227,28 @@ Public Class Classe_ProdServ
         End Get
     End Property
 
-    ''' <summary>Writes the product, and the fractionings taken out of its tab.</summary>
+    Private _Controlador_Fotos As Classe_ProdServ_Fotos
+
+    ''' <summary>The pictures of the current product, read when first asked for them.</summary>
+    Public ReadOnly Property Controlador_Fotos As Classe_ProdServ_Fotos
+        Get
+            Dim Ordem = If(Linha Is Nothing, 0, Linha.Ordem)
+            If _Controlador_Fotos Is Nothing OrElse _Controlador_Fotos.Ordem_Prod_Serv <> Ordem Then
+                _Controlador_Fotos = New Classe_ProdServ_Fotos(Ordem)
+                If Ordem <> 0 Then _Controlador_Fotos.Pesquisar()
+            End If
+            Return _Controlador_Fotos
+        End Get
+    End Property
+
+    ''' <summary>Writes the product, its pictures and the fractionings taken out of its tab.</summary>
     Public Overrides Sub Gravar_Linha()
         MyBase.Gravar_Linha()
         If _Controlador_Fracionamento IsNot Nothing AndAlso _Controlador_Fracionamento.Ordem_Prod_Serv = Linha.Ordem Then _Controlador_Fracionamento.Gravar_Lista()
+        If _Controlador_Fotos IsNot Nothing AndAlso (_Controlador_Fotos.Ordem_Prod_Serv = 0 OrElse _Controlador_Fotos.Ordem_Prod_Serv = Linha.Ordem) Then
+            _Controlador_Fotos.Ordem_Prod_Serv = Linha.Ordem
+            _Controlador_Fotos.Gravar_Fotos()
+        End If
     End Sub
 #End Region
 
