@@ -29,6 +29,7 @@ Public MustInherit Class Classe_Movimento
     Private _Controlador_Vendedor_2 As Classe_Funcionarios
     Private _Controlador_Documentos_Fiscais As Classe_Movimento_Documentos_Fiscais
     Private _Controlador_DAV As Classe_Movimento_DAV
+    Private _Controlador_Checkout As Classe_Movimento_Checkout
 
     Public Event Gravacao_Concluida(Erro As Exception)
     Public Event Concluiu_Acha1_Operacao()
@@ -116,6 +117,14 @@ Public MustInherit Class Classe_Movimento
         Get
             If _Controlador_Documentos_Fiscais Is Nothing Then _Controlador_Documentos_Fiscais = New Classe_Movimento_Documentos_Fiscais
             Return _Controlador_Documentos_Fiscais
+        End Get
+    End Property
+
+    ''' <summary>Who holds the movement open and who waits for it.</summary>
+    Public ReadOnly Property Controlador_Checkout As Classe_Movimento_Checkout
+        Get
+            If _Controlador_Checkout Is Nothing Then _Controlador_Checkout = New Classe_Movimento_Checkout(Me)
+            Return _Controlador_Checkout
         End Get
     End Property
 
@@ -381,10 +390,30 @@ Public MustInherit Class Classe_Movimento
         _Controlador_DAV = Nothing
         Controlador_Itens.Controlador_Movimento = Me
         Controlador_Itens.Pesquisar()
+        ' The row keeps who held the movement when it was read (the screen decides by it); the
+        ' current employee takes it now when it was free, or waits in its queue.
+        Controlador_Checkout.Tomar_Movimento(Linha.Ordem)
         If Linha.Ordem_Filial <> 0 AndAlso Controlador_Operacoes IsNot Nothing Then RaiseEvent Concluiu_Acha1_Operacao()
         Movimento_Alterado = False
         Return True
     End Function
+
+    ''' <summary>
+    ''' Reads the movement by its key, or by its number (Sequencia) in the current branch with
+    ''' Usar_Sequencia, with its items.
+    ''' </summary>
+    Public Overloads Function Acha1(Valor As Long, Novo_Contexto As Boolean, Usar_Sequencia As Boolean) As Boolean
+        If Not Usar_Sequencia Then Return Acha1(Valor, CType(Nothing, String()), Novo_Contexto)
+        Dim Sequencia = CInt(Valor)
+        Dim Ordem_Filial = If(Ambiente.Filial_Atual.Instancia Is Nothing, 0, CInt(Ambiente.Filial_Atual.Instancia.Ordem))
+        Dim Ordem As Integer
+        Using Contexto As New S9DbContext(S9DbContext.Conexao)
+            Ordem = Contexto.Set(Of Movimento)().Where(Function(M) M.Sequencia = Sequencia AndAlso (Ordem_Filial = 0 OrElse M.Ordem_Filial = Ordem_Filial)).
+                        Select(Function(M) M.Ordem).FirstOrDefault()
+        End Using
+        Return Ordem <> 0 AndAlso Acha1(CLng(Ordem), CType(Nothing, String()), Novo_Contexto)
+    End Function
+
 
     ''' <summary>
     ''' Checks the items, totals them into the movement and writes the movement with its items.
