@@ -30,8 +30,9 @@ Public Class Classe_Financeiro_Contas_Configuracoes_v2
         _Nome_Tela = "FINANCEIRO_" & Tela_Origem.ToString().ToUpper() & "_" & Tipo_RecPag.ToString().ToUpper()
     End Sub
 
-    Public ReadOnly Property Detalhe_Plano_Contas3_Recebimento_Parcelamento As Detalhes_Sub_Tabela(Of Plano_Contas3, Detalhe_Sub_Tabela_Padrao) = Novo_Detalhe()
-    Public ReadOnly Property Detalhe_Plano_Contas3_Recebimento_Cheque As Detalhes_Sub_Tabela(Of Plano_Contas3, Detalhe_Sub_Tabela_Padrao) = Novo_Detalhe()
+    ''' <summary>The accounts of installments and cheques received; a screen may put one offering only some accounts.</summary>
+    Public Property Detalhe_Plano_Contas3_Recebimento_Parcelamento As Detalhes_Sub_Tabela(Of View_Plano_Contas3) = Novo_Detalhe_View()
+    Public Property Detalhe_Plano_Contas3_Recebimento_Cheque As Detalhes_Sub_Tabela(Of View_Plano_Contas3) = Novo_Detalhe_View()
     Public ReadOnly Property Detalhe_Plano_Contas3_Recebimento_Cartao As Detalhes_Sub_Tabela(Of Plano_Contas3, Detalhe_Sub_Tabela_Padrao) = Novo_Detalhe()
     Public ReadOnly Property Detalhe_Plano_Contas3_RecDesp As Detalhes_Sub_Tabela(Of Plano_Contas3, Detalhe_Sub_Tabela_Padrao) = Novo_Detalhe()
     Public ReadOnly Property Detalhe_Plano_Contas3_Debito As Detalhes_Sub_Tabela(Of Plano_Contas3, Detalhe_Sub_Tabela_Padrao) = Novo_Detalhe()
@@ -42,8 +43,12 @@ Public Class Classe_Financeiro_Contas_Configuracoes_v2
         Return New Detalhes_Sub_Tabela(Of Plano_Contas3, Detalhe_Sub_Tabela_Padrao)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
     End Function
 
-    Private Function Detalhes() As Dictionary(Of String, Detalhes_Sub_Tabela(Of Plano_Contas3, Detalhe_Sub_Tabela_Padrao))
-        Return New Dictionary(Of String, Detalhes_Sub_Tabela(Of Plano_Contas3, Detalhe_Sub_Tabela_Padrao)) From {{"PLANO_CONTAS3_RECEBIMENTO_PARCELAMENTO", Detalhe_Plano_Contas3_Recebimento_Parcelamento}, {"PLANO_CONTAS3_RECEBIMENTO_CHEQUE", Detalhe_Plano_Contas3_Recebimento_Cheque}, {"PLANO_CONTAS3_RECEBIMENTO_CARTAO", Detalhe_Plano_Contas3_Recebimento_Cartao}, {"PLANO_CONTAS3_RECDESP", Detalhe_Plano_Contas3_RecDesp}, {"PLANO_CONTAS3_DEBITO", Detalhe_Plano_Contas3_Debito}, {"PLANO_CONTAS3_TAXA", Detalhe_Plano_Contas3_Taxa}, {"PLANO_CONTAS3_TROCO", Detalhe_Plano_Contas3_Troco}}
+    Private Shared Function Novo_Detalhe_View() As Detalhes_Sub_Tabela(Of View_Plano_Contas3)
+        Return New Detalhes_Sub_Tabela(Of View_Plano_Contas3)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+    End Function
+
+    Private Function Detalhes() As Dictionary(Of String, Detalhes_Sub_Tabela)
+        Return New Dictionary(Of String, Detalhes_Sub_Tabela) From {{"PLANO_CONTAS3_RECEBIMENTO_PARCELAMENTO", Detalhe_Plano_Contas3_Recebimento_Parcelamento}, {"PLANO_CONTAS3_RECEBIMENTO_CHEQUE", Detalhe_Plano_Contas3_Recebimento_Cheque}, {"PLANO_CONTAS3_RECEBIMENTO_CARTAO", Detalhe_Plano_Contas3_Recebimento_Cartao}, {"PLANO_CONTAS3_RECDESP", Detalhe_Plano_Contas3_RecDesp}, {"PLANO_CONTAS3_DEBITO", Detalhe_Plano_Contas3_Debito}, {"PLANO_CONTAS3_TAXA", Detalhe_Plano_Contas3_Taxa}, {"PLANO_CONTAS3_TROCO", Detalhe_Plano_Contas3_Troco}}
     End Function
 
 #Region "Valores"
@@ -475,7 +480,7 @@ Public Class Classe_Financeiro_Contas_Configuracoes_v2
         Dim Lidos = Dados()
         For Each Linha_Lida In Lidos.Lista.Cast(Of Configuracoes_Filtros)()
             If Linha_Lida.Valor Is Nothing Then Continue For
-            Dim D As Detalhes_Sub_Tabela(Of Plano_Contas3, Detalhe_Sub_Tabela_Padrao) = Nothing
+            Dim D As Detalhes_Sub_Tabela = Nothing
             If Detalhes().TryGetValue(Linha_Lida.Campo, D) Then
                 D.Valor_Salvar = CInt(Val(Linha_Lida.Valor))
             Else
@@ -489,8 +494,8 @@ Public Class Classe_Financeiro_Contas_Configuracoes_v2
         Envia_Propriedade_Alterada("")
     End Sub
 
-    ''' <summary>Writes every setting changed or read, and the accounts chosen.</summary>
-    Public Sub Salvar_Configuracoes()
+    ''' <summary>Writes every setting changed or read, and the accounts chosen (Recarregar: read them again afterwards).</summary>
+    Public Sub Salvar_Configuracoes(Optional Recarregar As Boolean = False)
         Dim Gravar = Dados()
         For Each Par In _Valores
             Gravar.Valor_Campo(Par.Key) = Par.Value
@@ -500,6 +505,11 @@ Public Class Classe_Financeiro_Contas_Configuracoes_v2
         Next
         Gravar.Gravar_Lista_Sync()
         Guardar_Gravados()
+        If Recarregar Then
+            _Carregado = False
+            _Valores.Clear()
+            Carregar_Configuracoes_Anteriores()
+        End If
     End Sub
 
     ''' <summary>Drops the changes made since the settings were last read or written.</summary>
