@@ -36,4 +36,24 @@ Public Class View_Funcionarios_Operacoes_Saida
         End Set
     End Property
 
+    Private _Ordem_Funcionario As Integer
+    Public Property Ordem_Funcionario As Integer
+        Get
+            Return _Ordem_Funcionario
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Funcionario, value)
+        End Set
+    End Property
+
+    Private _Ordem_Operacao As Integer
+    Public Property Ordem_Operacao As Integer
+        Get
+            Return _Ordem_Operacao
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Operacao, value)
+        End Set
+    End Property
+
 End Class

@@ -357,6 +357,31 @@ Public MustInherit Class Classe_Movimento
         End If
     End Sub
 
+    ''' <summary>
+    ''' Refuses an operation the current employee may not use: an employee with operations released
+    ''' to him (View_Funcionarios_Operacoes_Saida / _Entrada, by the movement's kind) uses only those.
+    ''' </summary>
+    Public Sub Verificar_Operacao_Liberada_Funcionario(Ordem_Operacao As Integer)
+        If Ordem_Operacao = 0 OrElse Ambiente.Usuario_Atual.Instancia Is Nothing Then Exit Sub
+        Dim Ordem_Funcionario = CInt(Ambiente.Usuario_Atual.Instancia.Ordem)
+        Dim Liberadas As List(Of Integer)
+        Using Contexto As New S9DbContext(S9DbContext.Conexao)
+            If Entrada_Saida_Enum = Tipos_Operacao.Entrada Then
+                Liberadas = Contexto.Set(Of View_Funcionarios_Operacoes_Entrada)().Where(Function(O) O.Ordem_Funcionario = Ordem_Funcionario).Select(Function(O) O.Ordem_Operacao).ToList()
+            Else
+                Liberadas = Contexto.Set(Of View_Funcionarios_Operacoes_Saida)().Where(Function(O) O.Ordem_Funcionario = Ordem_Funcionario).Select(Function(O) O.Ordem_Operacao).ToList()
+            End If
+        End Using
+        If Not Operacao_Liberada(Liberadas, Ordem_Operacao) Then
+            Throw New Campo_Incorreto("Operação", "O funcionário '" & CStr(Ambiente.Usuario_Atual.Instancia.Apelido) & "' não tem permissão para utilizar esta operação de " & Entrada_Saida_Minusculo & ".")
+        End If
+    End Sub
+
+    ''' <summary>Whether the operation is among those released (none released: every operation is).</summary>
+    Public Shared Function Operacao_Liberada(Liberadas As ICollection(Of Integer), Ordem_Operacao As Integer) As Boolean
+        Return Liberadas.Count = 0 OrElse Liberadas.Contains(Ordem_Operacao)
+    End Function
+
     ''' <summary>Writes only the fiscal observations of a written movement.</summary>
     Public Sub Gravar_Observacoes_Fiscais()
         If Linha Is Nothing OrElse Linha.Ordem = 0 Then Exit Sub
