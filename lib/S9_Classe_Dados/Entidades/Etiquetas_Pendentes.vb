@@ -116,4 +116,84 @@ Public Class Etiquetas_Pendentes
         End Set
     End Property
 
+    Private _Ordem_Filial As Integer
+    Public Property Ordem_Filial As Integer
+        Get
+            Return _Ordem_Filial
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Filial, value)
+        End Set
+    End Property
+
+    Private _Ordem_Prod_Serv As Integer
+    Public Property Ordem_Prod_Serv As Integer
+        Get
+            Return _Ordem_Prod_Serv
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Prod_Serv, value)
+        End Set
+    End Property
+
+    Private _Ordem_Cor As Integer
+    Public Property Ordem_Cor As Integer
+        Get
+            Return _Ordem_Cor
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Cor, value)
+        End Set
+    End Property
+
+    Private _Ordem_Tamanho As Integer
+    Public Property Ordem_Tamanho As Integer
+        Get
+            Return _Ordem_Tamanho
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Tamanho, value)
+        End Set
+    End Property
+
+    Private _Ordem_Cli_For As Integer
+    Public Property Ordem_Cli_For As Integer
+        Get
+            Return _Ordem_Cli_For
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Cli_For, value)
+        End Set
+    End Property
+
+    Private _Ordem_Funcionario As Integer
+    Public Property Ordem_Funcionario As Integer
+        Get
+            Return _Ordem_Funcionario
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Funcionario, value)
+        End Set
+    End Property
+
+    Private _Quantidade As Decimal
+    Public Property Quantidade As Decimal
+        Get
+            Return _Quantidade
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Quantidade, value)
+        End Set
+    End Property
+
+    Private _Lote As String
+    Public Property Lote As String
+        Get
+            Return _Lote
+        End Get
+        Set(value As String)
+            SetProperty(_Lote, value)
+        End Set
+    End Property
+
 End Class
