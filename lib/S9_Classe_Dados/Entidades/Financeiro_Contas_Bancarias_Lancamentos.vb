@@ -16,4 +16,129 @@ Public Class Financeiro_Contas_Bancarias_Lancamentos
         End Set
     End Property
 
+    Private _Ordem_Conta_Bancaria As Integer
+    Public Property Ordem_Conta_Bancaria As Integer
+        Get
+            Return _Ordem_Conta_Bancaria
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Conta_Bancaria, value)
+        End Set
+    End Property
+
+    Private _Ordem_Filial As Integer
+    Public Property Ordem_Filial As Integer
+        Get
+            Return _Ordem_Filial
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Filial, value)
+        End Set
+    End Property
+
+    ''' <summary>Who the entry is from or to, once identified.</summary>
+    Private _Ordem_Cli_For As Integer
+    Public Property Ordem_Cli_For As Integer
+        Get
+            Return _Ordem_Cli_For
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Cli_For, value)
+        End Set
+    End Property
+
+    ''' <summary>The date of the entry in the bank.</summary>
+    Private _Data_Emissao As Date?
+    Public Property Data_Emissao As Date?
+        Get
+            Return _Data_Emissao
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data_Emissao, value)
+        End Set
+    End Property
+
+    ''' <summary>The date the entry was written.</summary>
+    Private _Data_Gravacao As Date?
+    Public Property Data_Gravacao As Date?
+        Get
+            Return _Data_Gravacao
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data_Gravacao, value)
+        End Set
+    End Property
+
+    Private _Numero_Documento As String
+    Public Property Numero_Documento As String
+        Get
+            Return _Numero_Documento
+        End Get
+        Set(value As String)
+            SetProperty(_Numero_Documento, value)
+        End Set
+    End Property
+
+    Private _Tipo_Documento As String
+    Public Property Tipo_Documento As String
+        Get
+            Return _Tipo_Documento
+        End Get
+        Set(value As String)
+            SetProperty(_Tipo_Documento, value)
+        End Set
+    End Property
+
+    Private _Descricao As String
+    Public Property Descricao As String
+        Get
+            Return _Descricao
+        End Get
+        Set(value As String)
+            SetProperty(_Descricao, value)
+        End Set
+    End Property
+
+    Private _Valor As Decimal
+    Public Property Valor As Decimal
+        Get
+            Return _Valor
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Valor, value)
+        End Set
+    End Property
+
+    ''' <summary>The Credito_Debito code of the entry: money into the account (Credito) or out of it (Debito).</summary>
+    Private _Credito_Debito As String
+    Public Property Credito_Debito As String
+        Get
+            Return _Credito_Debito
+        End Get
+        Set(value As String)
+            SetProperty(_Credito_Debito, value)
+        End Set
+    End Property
+
+    ''' <summary>The entry was matched with the bank statement.</summary>
+    Private _Consolidado As Boolean
+    Public Property Consolidado As Boolean
+        Get
+            Return _Consolidado
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Consolidado, value)
+        End Set
+    End Property
+
+    Private _Tela_Origem As String
+    Public Property Tela_Origem As String
+        Get
+            Return _Tela_Origem
+        End Get
+        Set(value As String)
+            SetProperty(_Tela_Origem, value)
+        End Set
+    End Property
+
 End Class
