@@ -36,4 +36,17 @@ Public Class Classe_Operacoes_Movimento
         Return Acha1(Function(O) O.Ordem = Ordem AndAlso O.Entrada_Saida = Codigo, Nothing, Novo_Contexto)
     End Function
 
+    ''' <summary>Reads the operation of the given key, of the movement's direction and of one of the kinds given (Operacoes.Tipo).</summary>
+    Public Function Acha1_Movimento_Ordem(Ordem As Integer, Tipos As List(Of String)) As Boolean
+        Dim Codigo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(_Entrada_Saida))
+        Return Acha1(Function(O) O.Ordem = Ordem AndAlso O.Entrada_Saida = Codigo AndAlso Tipos.Contains(O.Tipo), Nothing, False)
+    End Function
+
+    ''' <summary>Reads the operation of the given code, of the movement's direction (and of one of the kinds given).</summary>
+    Public Function Acha1_Movimento_Codigo(Codigo_Operacao As String, Optional Tipos As List(Of String) = Nothing) As Boolean
+        Dim Codigo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(_Entrada_Saida))
+        If Tipos Is Nothing Then Return Acha1(Function(O) O.Codigo = Codigo_Operacao AndAlso O.Entrada_Saida = Codigo, Nothing, False)
+        Return Acha1(Function(O) O.Codigo = Codigo_Operacao AndAlso O.Entrada_Saida = Codigo AndAlso Tipos.Contains(O.Tipo), Nothing, False)
+    End Function
+
 End Class

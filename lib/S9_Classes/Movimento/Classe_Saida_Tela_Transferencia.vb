@@ -50,6 +50,75 @@ Public Class Classe_Saida_Tela_Transferencia
         End Get
     End Property
 
+    Private _Codigo_Cli_For As String = ""
+    Private _Nome_Cli_For As String = ""
+    Private _Ordem_Operacao As Integer
+    Private _Codigo_Operacao As String = ""
+    Private _Nome_Operacao As String = ""
+
+    ''' <summary>The customer record the transfer goes to (the movement's customer).</summary>
+    Public Property Ordem_Cli_For As Integer
+        Get
+            Return If(Linha Is Nothing, 0, Linha.Ordem_Cli_For)
+        End Get
+        Set(value As Integer)
+            If Linha IsNot Nothing Then Linha.Ordem_Cli_For = value
+            Envia_Propriedade_Alterada("Ordem_Cli_For")
+        End Set
+    End Property
+
+    ''' <summary>The code of the transfer's customer, as typed or found.</summary>
+    Public Property Codigo_Cli_For As String
+        Get
+            Return _Codigo_Cli_For
+        End Get
+        Set(value As String)
+            _Codigo_Cli_For = If(value, "")
+            Envia_Propriedade_Alterada("Codigo_Cli_For")
+        End Set
+    End Property
+
+    Public Property Nome_Cli_For As String
+        Get
+            Return _Nome_Cli_For
+        End Get
+        Set(value As String)
+            _Nome_Cli_For = If(value, "")
+            Envia_Propriedade_Alterada("Nome_Cli_For")
+        End Set
+    End Property
+
+    ''' <summary>The exit operation of the transfer (an operation of kind Transferencia).</summary>
+    Public Property Ordem_Operacao As Integer
+        Get
+            Return _Ordem_Operacao
+        End Get
+        Set(value As Integer)
+            _Ordem_Operacao = value
+            Envia_Propriedade_Alterada("Ordem_Operacao")
+        End Set
+    End Property
+
+    Public Property Codigo_Operacao As String
+        Get
+            Return _Codigo_Operacao
+        End Get
+        Set(value As String)
+            _Codigo_Operacao = If(value, "")
+            Envia_Propriedade_Alterada("Codigo_Operacao")
+        End Set
+    End Property
+
+    Public Property Nome_Operacao As String
+        Get
+            Return _Nome_Operacao
+        End Get
+        Set(value As String)
+            _Nome_Operacao = If(value, "")
+            Envia_Propriedade_Alterada("Nome_Operacao")
+        End Set
+    End Property
+
     ''' <summary>Whether the last Pesquisa_Linha found the transfer.</summary>
     Public ReadOnly Property Achou_Linha As Boolean
         Get
@@ -61,6 +130,8 @@ Public Class Classe_Saida_Tela_Transferencia
     Public Overrides Sub Nova_Linha()
         MyBase.Nova_Linha()
         _Controlador_Saida_Transferencia.Nova_Linha()
+        Codigo_Cli_For = "" : Nome_Cli_For = ""
+        Ordem_Operacao = 0 : Codigo_Operacao = "" : Nome_Operacao = ""
     End Sub
 
     ''' <summary>
