@@ -96,6 +96,36 @@ Public Class Prod_Serv
         End Set
     End Property
 
+    Private _Ordem_Pesquisa1 As Integer
+    Public Property Ordem_Pesquisa1 As Integer
+        Get
+            Return _Ordem_Pesquisa1
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Pesquisa1, value)
+        End Set
+    End Property
+
+    Private _Ordem_Pesquisa2 As Integer
+    Public Property Ordem_Pesquisa2 As Integer
+        Get
+            Return _Ordem_Pesquisa2
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Pesquisa2, value)
+        End Set
+    End Property
+
+    Private _Ordem_Pesquisa3 As Integer
+    Public Property Ordem_Pesquisa3 As Integer
+        Get
+            Return _Ordem_Pesquisa3
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Pesquisa3, value)
+        End Set
+    End Property
+
     Private _Perc_Lucro As Decimal
     Public Property Perc_Lucro As Decimal
         Get

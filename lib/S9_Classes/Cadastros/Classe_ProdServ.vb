@@ -81,6 +81,7 @@ Public Class Classe_ProdServ
         Dim Tipos = Filtro.Tipos_Selecionados()
         Consulta = Consulta.Where(Function(P) Tipos.Contains(P.Tipo))
         If Ordem_Ignorar <> 0 Then Consulta = Consulta.Where(Function(P) P.Ordem <> Ordem_Ignorar)
+        Consulta = Filtrar_Classificacao(Consulta, Filtro)
 
         Texto = If(Texto, "").Trim()
         If Texto <> "" Then
@@ -92,6 +93,33 @@ Public Class Classe_ProdServ
         End If
 
         Return Consulta.OrderBy(Function(P) P.Nome).ThenBy(Function(P) P.Ordem)
+    End Function
+
+    ''' <summary>The items of Consulta of the class, subclass, group, family, manufacturer, sale unit and free search values
+    ''' chosen in the filters (none: any), and of the situations ticked.</summary>
+    Public Shared Function Filtrar_Classificacao(Consulta As IQueryable(Of Prod_Serv), Filtro As Classe_ProdServ_Filtros) As IQueryable(Of Prod_Serv)
+        Dim Classe = Filtro.Ordem_Filtro("Ordem_Classe")
+        Dim Subclasse = Filtro.Ordem_Filtro("Ordem_Subclasse")
+        Dim Grupo = Filtro.Ordem_Filtro("Ordem_Grupo")
+        Dim Familia = Filtro.Ordem_Filtro("Ordem_Familia")
+        Dim Fabricante = Filtro.Ordem_Filtro("Ordem_Fabricante")
+        Dim Unidade = Filtro.Ordem_Filtro("Ordem_Unidade_Venda")
+        Dim Pesquisa1 = Filtro.Ordem_Pesquisa(1)
+        Dim Pesquisa2 = Filtro.Ordem_Pesquisa(2)
+        Dim Pesquisa3 = Filtro.Ordem_Pesquisa(3)
+        If Classe <> 0 Then Consulta = Consulta.Where(Function(P) P.Ordem_Classe = Classe)
+        If Subclasse <> 0 Then Consulta = Consulta.Where(Function(P) P.Ordem_Subclasse = Subclasse)
+        If Grupo <> 0 Then Consulta = Consulta.Where(Function(P) P.Ordem_Grupo = Grupo)
+        If Familia <> 0 Then Consulta = Consulta.Where(Function(P) P.Ordem_Familia = Familia)
+        If Fabricante <> 0 Then Consulta = Consulta.Where(Function(P) P.Ordem_Fabricante = Fabricante)
+        If Unidade <> 0 Then Consulta = Consulta.Where(Function(P) P.Ordem_Unidade_Venda = Unidade)
+        If Pesquisa1 <> 0 Then Consulta = Consulta.Where(Function(P) P.Ordem_Pesquisa1 = Pesquisa1)
+        If Pesquisa2 <> 0 Then Consulta = Consulta.Where(Function(P) P.Ordem_Pesquisa2 = Pesquisa2)
+        If Pesquisa3 <> 0 Then Consulta = Consulta.Where(Function(P) P.Ordem_Pesquisa3 = Pesquisa3)
+        If Filtro.Sit_Nao_Incluir_Listas Then Consulta = Consulta.Where(Function(P) P.Nao_Incluir_Tabela)
+        If Filtro.Sit_Nao_Imprime_Etiqueta Then Consulta = Consulta.Where(Function(P) P.Nao_Imprimir_Etiqueta)
+        If Filtro.Sit_Complemento_Nome Then Consulta = Consulta.Where(Function(P) P.Permite_Complemento)
+        Return Consulta
     End Function
 #End Region
 
@@ -184,6 +212,36 @@ Public Class Classe_ProdServ
         Get
             If _Detalhe_Moeda Is Nothing Then _Detalhe_Moeda = New Detalhes_Sub_Tabela(Of Moedas)(Conexao, "Codigo", "Nome", "Ordem")
             Return _Detalhe_Moeda
+        End Get
+    End Property
+
+    Private _Detalhe_Pesquisa1 As Detalhes_Sub_Tabela(Of Pesquisa1)
+
+    ''' <summary>The value of the item's free search field 1.</summary>
+    Public ReadOnly Property Detalhe_Pesquisa1 As Detalhes_Sub_Tabela(Of Pesquisa1)
+        Get
+            If _Detalhe_Pesquisa1 Is Nothing Then _Detalhe_Pesquisa1 = New Detalhes_Sub_Tabela(Of Pesquisa1)(Conexao, "Codigo", "Nome", "Ordem")
+            Return _Detalhe_Pesquisa1
+        End Get
+    End Property
+
+    Private _Detalhe_Pesquisa2 As Detalhes_Sub_Tabela(Of Pesquisa2)
+
+    ''' <summary>The value of the item's free search field 2.</summary>
+    Public ReadOnly Property Detalhe_Pesquisa2 As Detalhes_Sub_Tabela(Of Pesquisa2)
+        Get
+            If _Detalhe_Pesquisa2 Is Nothing Then _Detalhe_Pesquisa2 = New Detalhes_Sub_Tabela(Of Pesquisa2)(Conexao, "Codigo", "Nome", "Ordem")
+            Return _Detalhe_Pesquisa2
+        End Get
+    End Property
+
+    Private _Detalhe_Pesquisa3 As Detalhes_Sub_Tabela(Of Pesquisa3)
+
+    ''' <summary>The value of the item's free search field 3.</summary>
+    Public ReadOnly Property Detalhe_Pesquisa3 As Detalhes_Sub_Tabela(Of Pesquisa3)
+        Get
+            If _Detalhe_Pesquisa3 Is Nothing Then _Detalhe_Pesquisa3 = New Detalhes_Sub_Tabela(Of Pesquisa3)(Conexao, "Codigo", "Nome", "Ordem")
+            Return _Detalhe_Pesquisa3
         End Get
     End Property
 
