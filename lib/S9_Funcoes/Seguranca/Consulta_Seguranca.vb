@@ -23,5 +23,11 @@ Namespace Seguranca
                                                          Mensagem, Exibir_Mensagem)
         End Function
 
+        ''' <summary>Whether the employee has the function (a button's, ...) of the screen; the refusal is shown over Componente.</summary>
+        Public Function Funcao_Existe(Funcionario As Integer, Tela As String, Funcao As Classe_Segurancas.Tipo_Funcao,
+                                      Optional Componente As Object = Nothing) As Boolean
+            Return Classe_Segurancas.Consultar_Seguranca(Funcionario, Tela, Funcao, Componente)
+        End Function
+
     End Module
 End Namespace
