@@ -566,4 +566,14 @@ Public Class Operacoes
         End Set
     End Property
 
+    Private _Inativo As Boolean
+    Public Property Inativo As Boolean
+        Get
+            Return _Inativo
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Inativo, value)
+        End Set
+    End Property
+
 End Class

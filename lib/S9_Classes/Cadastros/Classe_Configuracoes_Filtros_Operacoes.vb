@@ -48,19 +48,69 @@ Public Class Classe_Configuracoes_Filtros_Operacoes
         End Set
     End Property
 
+    ''' <summary>Every type of operation, whatever Tipos holds.</summary>
+    Public Property Tipo_Todas As Boolean
+        Get
+            Return Valor_Campo_Tipado("Tipo_Todas", True)
+        End Get
+        Set(value As Boolean)
+            Valor_Campo("Tipo_Todas") = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Active operations (Ativo) and/or inactive ones (Inativo); with both, neither or Todos_Ativo_Inativo
+    ''' the search reads every operation.
+    ''' </summary>
+    Public Property Ativo As Boolean
+        Get
+            Return Valor_Campo_Tipado("Ativo", True)
+        End Get
+        Set(value As Boolean)
+            Valor_Campo("Ativo") = value
+        End Set
+    End Property
+
+    Public Property Inativo As Boolean
+        Get
+            Return Valor_Campo_Tipado("Inativo", False)
+        End Get
+        Set(value As Boolean)
+            Valor_Campo("Inativo") = value
+        End Set
+    End Property
+
+    Public Property Todos_Ativo_Inativo As Boolean
+        Get
+            Return Valor_Campo_Tipado("Todos_Ativo_Inativo", False)
+        End Get
+        Set(value As Boolean)
+            Valor_Campo("Todos_Ativo_Inativo") = value
+        End Set
+    End Property
+
     ''' <summary>Back to the default filters: every type, the screen's page size.</summary>
     Public Sub Limpa_Propriedades()
         Tipos = ""
+        Tipo_Todas = True
+        Ativo = True
+        Inativo = False
+        Todos_Ativo_Inativo = False
         Registros_Pagina = 0
         Buscar_Apenas_Pelo_Inicio = False
     End Sub
 
-    ''' <summary>The operations of Consulta that hold Texto (name or code) and are of the types chosen.</summary>
-    Public Shared Function Filtrar(Consulta As IQueryable(Of Operacoes), Texto As String, Tipos As List(Of String), Apenas_Pelo_Inicio As Boolean) As IQueryable(Of Operacoes)
-        If Tipos IsNot Nothing AndAlso Tipos.Count > 0 Then Consulta = Consulta.Where(Function(O) Tipos.Contains(O.Tipo))
+    ''' <summary>The operations of Consulta that hold Texto (name or code), active or inactive as chosen, of the types chosen.</summary>
+    Public Function Filtrar(Consulta As IQueryable(Of Operacoes), Texto As String) As IQueryable(Of Operacoes)
+        If Not Todos_Ativo_Inativo AndAlso Ativo <> Inativo Then
+            Dim Inativas = Inativo
+            Consulta = Consulta.Where(Function(O) O.Inativo = Inativas)
+        End If
+        Dim Tipos = If(Tipo_Todas, New List(Of String), Tipos_Selecionados())
+        If Tipos.Count > 0 Then Consulta = Consulta.Where(Function(O) Tipos.Contains(O.Tipo))
         Texto = If(Texto, "").Trim()
         If Texto <> "" Then
-            If Apenas_Pelo_Inicio Then
+            If Buscar_Apenas_Pelo_Inicio Then
                 Consulta = Consulta.Where(Function(O) O.Nome.StartsWith(Texto) OrElse O.Codigo = Texto)
             Else
                 Consulta = Consulta.Where(Function(O) O.Nome.Contains(Texto) OrElse O.Codigo = Texto)

@@ -197,6 +197,19 @@ Public Class Classe_Funcionarios
     End Function
 #End Region
 
+    Private _Controlador_Configuracoes_Avisos As Classe_Funcionarios_Configuracoes_Avisos
+
+    ''' <summary>The notices the employee of the row sees (read again when another employee is read).</summary>
+    Public ReadOnly Property Controlador_Configuracoes_Avisos As Classe_Funcionarios_Configuracoes_Avisos
+        Get
+            Dim Ordem = If(Linha Is Nothing, 0, Linha.Ordem)
+            If _Controlador_Configuracoes_Avisos Is Nothing OrElse _Controlador_Configuracoes_Avisos.Ordem_Funcionario <> Ordem Then
+                _Controlador_Configuracoes_Avisos = New Classe_Funcionarios_Configuracoes_Avisos(Ordem)
+            End If
+            Return _Controlador_Configuracoes_Avisos
+        End Get
+    End Property
+
 #Region "Detalhes"
     Private _Detalhe_Filial As Detalhes_Sub_Tabela(Of Filiais)
     Private _Detalhe_Cli_For As Detalhes_Sub_Tabela(Of Cli_For)

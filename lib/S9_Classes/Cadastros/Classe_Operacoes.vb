@@ -148,7 +148,7 @@ Public Class Classe_Operacoes
         Dim Direcao = Codigo_Tipo_Operacao
         Dim Internas = Ambiente.Movimento.Operacoes_Internas_Tipos.ToList()
         Dim Consulta = Contexto_Pesquisa.Set(Of Operacoes)().Where(Function(O) O.Entrada_Saida = Direcao AndAlso Not Internas.Contains(O.Tipo))
-        Consulta = Classe_Configuracoes_Filtros_Operacoes.Filtrar(Consulta, _Texto_Pesquisa, Controlador_Filtro.Tipos_Selecionados(), Controlador_Filtro.Buscar_Apenas_Pelo_Inicio)
+        Consulta = Controlador_Filtro.Filtrar(Consulta, _Texto_Pesquisa)
         Return Consulta.OrderBy(Function(O) O.Nome).ThenBy(Function(O) O.Ordem)
     End Function
 #End Region
