@@ -335,7 +335,44 @@ Public MustInherit Class Classe_Movimento
 
     Private Sub Linha_Alterada(sender As Object, e As ComponentModel.PropertyChangedEventArgs)
         If Not Desabilita_Verificador_Movimento_Alterado Then Movimento_Alterado = True
+        If e.PropertyName = "Ordem_Tabela_Preco" AndAlso Atualizar_Precos Then Aplicar_Tabela_Preco(DirectCast(sender, Movimento).Ordem_Tabela_Preco)
     End Sub
+
+    ''' <summary>
+    ''' While set, a new price table of the movement (Linha.Ordem_Tabela_Preco) gives its items that
+    ''' table's prices; the screens clear it when the settings keep the items' prices.
+    ''' </summary>
+    Public Property Atualizar_Precos As Boolean = True
+
+    ''' <summary>Set while the movement search is used to bring another movement's items into this one.</summary>
+    Public Property Busca_Importacao_Itens As Boolean
+
+    ''' <summary>Gives the movement's items the prices of the price table given (items whose product has no price there keep theirs).</summary>
+    Public Sub Aplicar_Tabela_Preco(Ordem_Tabela_Preco As Integer)
+        If Ordem_Tabela_Preco = 0 Then Exit Sub
+        Dim Itens = Controlador_Itens.Lista_Sem_Excluidos
+        Dim Produtos = Itens.Where(Function(I) I.Linha_Banco_Dados.Ordem_Prod_Serv.HasValue).Select(Function(I) I.Linha_Banco_Dados.Ordem_Prod_Serv.Value).Distinct().ToList()
+        If Produtos.Count = 0 Then Exit Sub
+        Dim Precos As Dictionary(Of Integer, Decimal)
+        Using Contexto As New S9DbContext(S9DbContext.Conexao)
+            Precos = Contexto.Set(Of Prod_Serv_Precos)().Where(Function(P) P.Ordem_Tabela_Preco = Ordem_Tabela_Preco AndAlso Produtos.Contains(P.Ordem_Prod_Serv)).
+                        ToList().GroupBy(Function(P) P.Ordem_Prod_Serv).ToDictionary(Function(G) G.Key, Function(G) G.First().Preco)
+        End Using
+        Aplicar_Precos(Itens, Precos, Ordem_Tabela_Preco)
+    End Sub
+
+    ''' <summary>Gives each item the price of its product in Precos (a promotional price is kept).</summary>
+    Public Shared Sub Aplicar_Precos(Itens As IEnumerable(Of Movimento_Item), Precos As IDictionary(Of Integer, Decimal), Ordem_Tabela_Preco As Integer)
+        For Each Item In Itens
+            Dim Linha_Item = Item.Linha_Banco_Dados
+            If Linha_Item.Utilizou_Preco_Promocional OrElse Not Linha_Item.Ordem_Prod_Serv.HasValue Then Continue For
+            Dim Preco As Decimal
+            If Not Precos.TryGetValue(Linha_Item.Ordem_Prod_Serv.Value, Preco) Then Continue For
+            Linha_Item.Ordem_Tabela_Preco = Ordem_Tabela_Preco
+            Item.Preco_Unitario = Preco
+        Next
+    End Sub
+
 #End Region
 
 #Region "Tabela de preço e observações"
