@@ -1,3 +1,4 @@
+Imports System.Collections.ObjectModel
 Imports S9_Ambiente
 Imports S9_Ambiente.Enumerador.Financeiro
 Imports S9_Classe_Dados
@@ -223,5 +224,76 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
         End Using
         Acha1(Linha.Ordem, Nothing, True)
     End Sub
+
+    ''' <summary>A forecast account as the forecast list shows it.</summary>
+    Public Class Conta_Prevista_Item
+        Public Property Numero_Titulo As Integer
+        Public Property Tipo_Titulo As String
+        Public Property Fornece_Nome As String
+        Public Property Prev_Venc As Date?
+        Public Property Valor As Decimal
+    End Class
+
+    Private _Contas_Previstas As New ObservableCollection(Of Conta_Prevista_Item)
+
+    ''' <summary>The open forecast accounts of the kind of the screen (Preencher_Contas_Previstas).</summary>
+    Public Property Contas_Previstas As ObservableCollection(Of Conta_Prevista_Item)
+        Get
+            Return _Contas_Previstas
+        End Get
+        Set(value As ObservableCollection(Of Conta_Prevista_Item))
+            _Contas_Previstas = value
+            Envia_Propriedade_Alterada("Contas_Previstas")
+        End Set
+    End Property
+
+    ''' <summary>Reads the open forecast accounts of the kind of the screen in the current branch, by due date, with their customer/supplier.</summary>
+    Public Sub Preencher_Contas_Previstas()
+        Dim Codigo_RecPag = Codigo_Pagar_Receber
+        Dim Aberto = Codigo(Situacao_Conta.Em_Aberto)
+        Dim Filial = Filial_Atual()
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Previstas = (From C In Contexto.Set(Of Financeiro_Contas)().AsNoTracking()
+                             Where C.Conta_Prevista AndAlso C.Pagar_Receber = Codigo_RecPag AndAlso C.Situacao = Aberto AndAlso (Filial = 0 OrElse C.Ordem_Filial = Filial)
+                             Group Join P In Contexto.Set(Of Cli_For)() On C.Ordem_Cli_For Equals P.Ordem Into Pessoas = Group
+                             From P In Pessoas.DefaultIfEmpty()
+                             Order By C.Data_Vencimento, C.Ordem
+                             Select C.Ordem, C.Tipo, P.Nome, C.Data_Vencimento, C.Valor_Total).ToList()
+            Contas_Previstas = New ObservableCollection(Of Conta_Prevista_Item)(
+                Previstas.Select(Function(C) New Conta_Prevista_Item With {.Numero_Titulo = C.Ordem, .Tipo_Titulo = Nome_Tipo(C.Tipo), .Fornece_Nome = C.Nome,
+                                                                          .Prev_Venc = C.Data_Vencimento, .Valor = C.Valor_Total}))
+        End Using
+    End Sub
+
+    ''' <summary>The name of a kind of account from its code (the code itself when it names none).</summary>
+    Public Shared Function Nome_Tipo(Tipo As String) As String
+        For Each Item As Tipos_Conta In [Enum].GetValues(GetType(Tipos_Conta))
+            If Codigo(Item) = Tipo Then Return JaltaRio_Funcoes.Ex_Enumeradores.Ler_Nome(Item)
+        Next
+        Return Tipo
+    End Function
+
+    Private Shared Function Filial_Atual() As Integer
+        Return If(Ambiente.Filial_Atual.Instancia Is Nothing, 0, CInt(Ambiente.Filial_Atual.Instancia.Ordem))
+    End Function
+
+    ''' <summary>How many accounts of the kind of the screen are still open in the current branch.</summary>
+    Public ReadOnly Property Numero_Total_De_Contas_Pendentes As Integer
+        Get
+            Dim Codigo_RecPag = Codigo_Pagar_Receber
+            Dim Aberto = Codigo(Situacao_Conta.Em_Aberto)
+            Dim Filial = Filial_Atual()
+            Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+                Return Contexto.Set(Of Financeiro_Contas)().Count(Function(C) C.Pagar_Receber = Codigo_RecPag AndAlso C.Situacao = Aberto AndAlso (Filial = 0 OrElse C.Ordem_Filial = Filial))
+            End Using
+        End Get
+    End Property
+
+    ''' <summary>How many accounts were made from the account Ordem_Conta (the installments it became).</summary>
+    Public Function Retorna_Todas_Parcelas_Filhas(Ordem_Conta As Integer) As Integer
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Return Contexto.Set(Of Financeiro_Contas)().Count(Function(C) C.Ordem_Financeiro_Relacao = Ordem_Conta)
+        End Using
+    End Function
 
 End Class
