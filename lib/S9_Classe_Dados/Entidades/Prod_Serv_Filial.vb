@@ -16,4 +16,44 @@ Public Class Prod_Serv_Filial
         End Set
     End Property
 
+    Private _Ordem_Prod_Serv As Integer
+    Public Property Ordem_Prod_Serv As Integer
+        Get
+            Return _Ordem_Prod_Serv
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Prod_Serv, value)
+        End Set
+    End Property
+
+    Private _Ordem_Filial As Integer
+    Public Property Ordem_Filial As Integer
+        Get
+            Return _Ordem_Filial
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Filial, value)
+        End Set
+    End Property
+
+    Private _Preco_Custo As Decimal
+    Public Property Preco_Custo As Decimal
+        Get
+            Return _Preco_Custo
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Preco_Custo, value)
+        End Set
+    End Property
+
+    Private _Preco_Custo_Medio As Decimal
+    Public Property Preco_Custo_Medio As Decimal
+        Get
+            Return _Preco_Custo_Medio
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Preco_Custo_Medio, value)
+        End Set
+    End Property
+
 End Class
