@@ -246,7 +246,7 @@ Public Class Tela_Compromissos
 
         Controlador_Compromissos.Linha.Hora_Final = DateAdd(DateInterval.Minute,
                                                             Meio_Hora,
-                                                            Controlador_Compromissos.Linha.Hora_Inicial)
+                                                            Controlador_Compromissos.Linha.Hora_Inicial.Value)
 
         Exibir_Tela(Uc, Tela_Raiz, Tela_em_Si, True)
 

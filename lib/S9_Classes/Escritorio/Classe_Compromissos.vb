@@ -42,6 +42,16 @@ Public Class Classe_Compromissos
         Next
     End Sub
 
+    Private _Configuracoes As Classe_Compromissos_Configuracoes
+
+    ''' <summary>The user's calendar settings (the meaning of each colour), read when first asked.</summary>
+    Public ReadOnly Property Configuracoes As Classe_Compromissos_Configuracoes
+        Get
+            If _Configuracoes Is Nothing Then _Configuracoes = New Classe_Compromissos_Configuracoes
+            Return _Configuracoes
+        End Get
+    End Property
+
     ''' <summary>The user's choice of whether a new appointment is repeated (the editor clears it).</summary>
     Public Property Repetir As Boolean
 
