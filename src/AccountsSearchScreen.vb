@@ -72,6 +72,10 @@ Partial Public Class AccountsSearchScreen
     ''' </summary>
     Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
 
+    Public Sub Envia_Propriedade_Alterada(Propriedade As String)
+        RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(Propriedade))
+    End Sub
+
 #End Region
 
 #Region "Propriedades"

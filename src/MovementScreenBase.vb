@@ -428,4 +428,34 @@ Partial Public MustInherit Class MovementScreenBase
 
 #End Region
 
+#Region "Log e conexão"
+
+    ''' <summary>
+    ''' Writes an action of the screen to the log of the movements, under the entries' or the
+    ''' exits' screen. Com_Entrada_Saida and Com_Sequencia add the movement's kind and its
+    ''' sequence to the text (Classe_Movimento.Texto_Log).
+    ''' </summary>
+    Public Sub Grava_Log_V2(Acao As Global.System.Enum, Texto As String, Optional Com_Entrada_Saida As Boolean = False, Optional Com_Sequencia As Boolean = False)
+        If Controlador_Movimento IsNot Nothing Then Texto = Controlador_Movimento.Texto_Log(Texto, Com_Entrada_Saida, Com_Sequencia)
+        S9_Classe_Dados.Util.Log.Log.EscreverAsync(S9_Classe_Dados.Util.Log.[Enum].Modulo.Movimento, Tela_Log, Acao, Texto)
+    End Sub
+
+    Private ReadOnly Property Tela_Log As S9_Classe_Dados.Util.Log.[Enum].Telas
+        Get
+            If Controlador_Movimento IsNot Nothing AndAlso Controlador_Movimento.Entrada_Saida_Enum = S9_Ambiente.Enumerador.Tipos_Operacao.Entrada Then Return S9_Classe_Dados.Util.Log.[Enum].Telas.Entradas
+            Return S9_Classe_Dados.Util.Log.[Enum].Telas.Movimento_Saida
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Switches the screen to the offline base when the main one fails: the fiscal screens do it
+    ''' (they override this); the others keep the main connection.
+    ''' </summary>
+    Protected Overridable Sub Verifica_Conexao_Base_Dados()
+    End Sub
+
+    Protected Retorna_Se_Tem_Alteracao_Dirty As Boolean
+
+#End Region
+
 End Class

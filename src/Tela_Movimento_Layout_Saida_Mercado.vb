@@ -427,4 +427,33 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     End Sub
 #End Region
 
+#Region "Log e conexão"
+
+    ''' <summary>
+    ''' Writes an action of the screen to the log of the sales. Com_Entrada_Saida and
+    ''' Com_Sequencia add the movement's kind and its sequence to the text
+    ''' (Classe_Movimento.Texto_Log).
+    ''' </summary>
+    Public Sub Grava_Log_V2(Acao As Global.System.Enum, Texto As String, Optional Com_Entrada_Saida As Boolean = False, Optional Com_Sequencia As Boolean = False)
+        If Controlador_Movimento IsNot Nothing Then Texto = Controlador_Movimento.Texto_Log(Texto, Com_Entrada_Saida, Com_Sequencia)
+        S9_Classe_Dados.Util.Log.Log.EscreverAsync(S9_Classe_Dados.Util.Log.[Enum].Modulo.Movimento, S9_Classe_Dados.Util.Log.[Enum].Telas.Movimento_Saida, Acao, Texto)
+    End Sub
+
+    ''' <summary>
+    ''' Switches the screen to the offline base when the main one fails: the fiscal screen does it
+    ''' (it overrides this); this one keeps the main connection.
+    ''' </summary>
+    Protected Overridable Sub Verifica_Conexao_Base_Dados()
+    End Sub
+
+    ''' <summary>
+    ''' Shows the receipt's fields open or locked as the employee's permissions and the sale's
+    ''' financial state say; the permissions may be reloaded off the UI thread.
+    ''' </summary>
+    Private Sub Verificar_Permissao_Acesso_Formas_Pagamento()
+        Dispatcher.Invoke(New Action(AddressOf UpdateRecebimentoPagamentoState))
+    End Sub
+
+#End Region
+
 End Class

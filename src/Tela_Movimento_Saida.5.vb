@@ -17,6 +17,8 @@ Partial Public Class Tela_Movimento_Saida
     Inherits MovementScreenBase
     Implements S9_Classes.ITEF_Envio_Nota
 
+    Private Const Falso As Boolean = False, Verdadeiro As Boolean = True
+
 #Region " Buscar Movimento - Saída "
 
     ''' <summary>

@@ -100,4 +100,11 @@ Public Class UC_Movimento_Inicio_Saida
     Protected Overrides Sub Configura_Filtro_Vendedor_2()
     End Sub
 
+    ''' <summary>
+    ''' Switches the panel to the offline base when the main one fails: the fiscal panel does it
+    ''' (it overrides this); this one keeps the main connection.
+    ''' </summary>
+    Protected Overridable Sub Verifica_Conexao_Base_Dados()
+    End Sub
+
 End Class

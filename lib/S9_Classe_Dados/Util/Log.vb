@@ -44,6 +44,11 @@ Namespace Util.Log
             Return Task.Run(Sub() Escrever(Modulo, Telas, Acao, Descricao))
         End Function
 
+        ''' <summary>An entry of an action of any kind (Acao_BASICO, Acao_INTERMEDIARIO, Acao_GRAVACAO_DESTINO ...).</summary>
+        Public Function EscreverAsync(Modulo As [Enum].Modulo, Telas As [Enum].Telas, Acao As Global.System.Enum, Optional Descricao As String = "") As Task
+            Return Task.Run(Sub() Gravar_Entrada(Modulo.ToString, Telas.ToString, Acao.ToString, Descricao))
+        End Function
+
         ''' <summary>An entry of a financial search screen, named by its title.</summary>
         Public Sub Escrever_Log_Busca_Financeiro(Modulo As [Enum].Modulo, Titulo_Tela As String, Acao As [Enum].Acao_BASICO, Optional Descricao As String = "")
             Gravar_Entrada(Modulo.ToString, Titulo_Tela, Acao.ToString, Descricao)

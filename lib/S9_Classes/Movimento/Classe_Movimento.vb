@@ -550,4 +550,25 @@ Public MustInherit Class Classe_Movimento
     End Function
 #End Region
 
+#Region "Log"
+
+    ''' <summary>
+    ''' The text of a movement screen's log entry: the text, then (Com_Entrada_Saida) " na " and
+    ''' Entrada or Saída, then (Com_Sequencia) " Seq.:15 Tipo Operação: " and the kind of
+    ''' operation, or " Seq.: 0 (Não gravado)" while the movement is not saved.
+    ''' </summary>
+    Public Function Texto_Log(Texto As String, Com_Entrada_Saida As Boolean, Com_Sequencia As Boolean) As String
+        If Com_Entrada_Saida Then Texto &= " na " & Entrada_Saida
+        If Com_Sequencia Then
+            If Linha IsNot Nothing AndAlso Linha.Sequencia <> 0 Then
+                Texto &= " Seq.:" & Linha.Sequencia & " Tipo Operação: " & Linha.Tipo_Operacao
+            Else
+                Texto &= " Seq.: 0 (Não gravado)"
+            End If
+        End If
+        Return Texto
+    End Function
+
+#End Region
+
 End Class
