@@ -297,6 +297,44 @@ Public MustInherit Class Classe_Movimento
         End Get
     End Property
 
+    ''' <summary>"entradas" or "saídas", as the messages write them.</summary>
+    Public ReadOnly Property Entrada_Saida_Minusculo_Plural As String
+        Get
+            Return Entrada_Saida_Minusculo & "s"
+        End Get
+    End Property
+
+    ''' <summary>While set, Calcula_Campos_Totalizadores leaves the totals as they are (the screen sets several values first).</summary>
+    Public Property FLAG_Nao_Calcular_Campos_Totalizadores As Boolean
+
+    ''' <summary>Totals the items into the movement (Totalizador Nothing) or into the row given.</summary>
+    Public Sub Calcula_Campos_Totalizadores(Totalizador As Movimento)
+        If FLAG_Nao_Calcular_Campos_Totalizadores Then Exit Sub
+        Dim Destino = If(Totalizador, Linha)
+        If Destino Is Nothing Then Exit Sub
+        Totalizar(Destino, Controlador_Itens.Lista_Sem_Excluidos)
+    End Sub
+
+    ''' <summary>Whether fiscal documents were issued for the written movement.</summary>
+    Public Function Existe_Documento_Fiscal_Associado() As Boolean
+        If Linha Is Nothing OrElse Linha.Ordem = 0 Then Return False
+        Controlador_Documentos_Fiscais.Pesquisar(Linha.Ordem)
+        Return Controlador_Documentos_Fiscais.Lista IsNot Nothing AndAlso Controlador_Documentos_Fiscais.Lista.Count > 0
+    End Function
+
+    ''' <summary>Writes the movement with its items; the error of the writing is thrown to the caller.</summary>
+    Public Sub Gravar()
+        Dim Erro As Exception = Nothing
+        Dim Concluiu As Gravacao_ConcluidaEventHandler = Sub(ex) Erro = ex
+        AddHandler Gravacao_Concluida, Concluiu
+        Try
+            Gravar_Linha()
+        Finally
+            RemoveHandler Gravacao_Concluida, Concluiu
+        End Try
+        If Erro IsNot Nothing Then Throw Erro
+    End Sub
+
     ''' <summary>The kind of operation of the movement (Linha.Tipo_Operacao).</summary>
     Public ReadOnly Property Tipo_Operacao As Tipos_Operacao
         Get
