@@ -199,4 +199,15 @@ Public Class Financeiro_Formas_Recebimento_Pagamento_v2
         End Set
     End Property
 
+    ''' <summary>The employee who received or paid (the cashier).</summary>
+    Private _Ordem_Usuario_Caixa As Integer
+    Public Property Ordem_Usuario_Caixa As Integer
+        Get
+            Return _Ordem_Usuario_Caixa
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Usuario_Caixa, value)
+        End Set
+    End Property
+
 End Class

@@ -56,4 +56,54 @@ Public Class View_Financeiro_Contas_Detalhes
         End Set
     End Property
 
+    Private _Ordem_Cli_For As Integer
+    Public Property Ordem_Cli_For As Integer
+        Get
+            Return _Ordem_Cli_For
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Cli_For, value)
+        End Set
+    End Property
+
+    Private _Ordem_Filial As Integer
+    Public Property Ordem_Filial As Integer
+        Get
+            Return _Ordem_Filial
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Filial, value)
+        End Set
+    End Property
+
+    Private _Ordem_Vendedor1 As Integer
+    Public Property Ordem_Vendedor1 As Integer
+        Get
+            Return _Ordem_Vendedor1
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Vendedor1, value)
+        End Set
+    End Property
+
+    Private _Ordem_Vendedor2 As Integer
+    Public Property Ordem_Vendedor2 As Integer
+        Get
+            Return _Ordem_Vendedor2
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Vendedor2, value)
+        End Set
+    End Property
+
+    Private _Ordem_Financeiro_Relacao As Integer
+    Public Property Ordem_Financeiro_Relacao As Integer
+        Get
+            Return _Ordem_Financeiro_Relacao
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Financeiro_Relacao, value)
+        End Set
+    End Property
+
 End Class

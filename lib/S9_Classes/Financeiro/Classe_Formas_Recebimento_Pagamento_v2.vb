@@ -505,6 +505,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
         End If
 
         _Linha.Ordem_Caixa = CInt(Val(If(Detalhe_Caixa.Valor_Salvar, 0)))
+        If Ambiente.Usuario_Atual.Instancia IsNot Nothing Then _Linha.Ordem_Usuario_Caixa = CInt(Ambiente.Usuario_Atual.Instancia.Ordem)
         _Linha.Ordem_Cli_For = CInt(Val(If(Detalhe_Cli_For.Valor_Salvar, _Linha.Ordem_Cli_For)))
         _Linha.Data = _Data_Recebimento_Pagamento
         _Linha.Juros = _Juros
