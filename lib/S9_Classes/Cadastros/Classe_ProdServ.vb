@@ -256,6 +256,134 @@ Public Class Classe_ProdServ
     End Property
 #End Region
 
+#Region "Leitura e gravação"
+    Private _Tipo_Inicial As String = ""
+    Private _Qtde_Estoque_Todas_Filiais As Decimal
+    Private _Qtde_Estoque_Filial_Atual As Decimal
+
+    ''' <summary>The kind (Tipo) the item had when read ("" for a new one): a change of kind is checked against it.</summary>
+    Public ReadOnly Property Tipo_Inicial As String
+        Get
+            Return _Tipo_Inicial
+        End Get
+    End Property
+
+    ''' <summary>The decimal places of the item's stock quantities.</summary>
+    Public ReadOnly Property Casas_Decimais_Estoque As Integer
+        Get
+            Return If(Linha Is Nothing, 0, CInt(Linha.Qtde_Fracionada_Casas_Decimais))
+        End Get
+    End Property
+
+    ''' <summary>The item's stock in every branch, as the register shows it.</summary>
+    Public Property Qtde_Estoque_Todas_Filiais As Decimal
+        Get
+            Return _Qtde_Estoque_Todas_Filiais
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Qtde_Estoque_Todas_Filiais, value)
+        End Set
+    End Property
+
+    ''' <summary>The item's stock in the current branch, as the register shows it.</summary>
+    Public Property Qtde_Estoque_Filial_Atual As Decimal
+        Get
+            Return _Qtde_Estoque_Filial_Atual
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Qtde_Estoque_Filial_Atual, value)
+        End Set
+    End Property
+
+    ''' <summary>Starts a new item, its code fields empty.</summary>
+    Public Overrides Sub Nova_Linha()
+        MyBase.Nova_Linha()
+        _Tipo_Inicial = ""
+        Envia_Propriedade_Detalhes(True)
+    End Sub
+
+    ''' <summary>Reads an item, with its code fields and the kind it has.</summary>
+    Public Overrides Function Acha1(Condicao As Linq.Expressions.Expression(Of Func(Of Prod_Serv, Boolean)), Optional Incluir As String() = Nothing, Optional Novo_Contexto As Boolean = False) As Boolean
+        Dim Achou = MyBase.Acha1(Condicao, Incluir, Novo_Contexto)
+        _Tipo_Inicial = If(Achou, Linha.Tipo, "")
+        If Achou Then Envia_Propriedade_Detalhes(True)
+        Return Achou
+    End Function
+
+    ''' <summary>
+    ''' Tells the screens the code fields changed; Ler_Da_Linha first sets them from the item's fields (after the item
+    ''' was filled from elsewhere, e.g. copied from another).
+    ''' </summary>
+    Public Sub Envia_Propriedade_Detalhes(Ler_Da_Linha As Boolean)
+        If Ler_Da_Linha AndAlso Linha IsNot Nothing Then
+            Ler_Detalhe(Detalhe_Classe, Linha.Ordem_Classe)
+            Ler_Detalhe(Detalhe_Subclasse, Linha.Ordem_Subclasse)
+            Ler_Detalhe(Detalhe_Grupo, Linha.Ordem_Grupo)
+            Ler_Detalhe(Detalhe_Familia, Linha.Ordem_Familia)
+            Ler_Detalhe(Detalhe_Fabricante, Linha.Ordem_Fabricante)
+            Ler_Detalhe(Detalhe_Moeda, Linha.Ordem_Moeda)
+            Ler_Detalhe(Detalhe_Unidade_Venda, Linha.Ordem_Unidade_Venda)
+            Ler_Detalhe(Detalhe_Pesquisa1, Linha.Ordem_Pesquisa1)
+            Ler_Detalhe(Detalhe_Pesquisa2, Linha.Ordem_Pesquisa2)
+            Ler_Detalhe(Detalhe_Pesquisa3, Linha.Ordem_Pesquisa3)
+        End If
+        For Each Nome In {"Detalhe_Classe", "Detalhe_Subclasse", "Detalhe_Grupo", "Detalhe_Familia", "Detalhe_Fabricante", "Detalhe_Moeda",
+                          "Detalhe_Unidade_Venda", "Detalhe_Pesquisa1", "Detalhe_Pesquisa2", "Detalhe_Pesquisa3"}
+            Envia_Propriedade_Alterada(Nome)
+        Next
+    End Sub
+
+    Private Shared Sub Ler_Detalhe(Detalhe As Detalhes_Sub_Tabela, Ordem As Integer)
+        If Ordem = 0 Then Detalhe.Inicializar() Else Detalhe.Valor_Salvar = Ordem
+    End Sub
+
+    Private Shared Function Ordem_Detalhe(Detalhe As Detalhes_Sub_Tabela) As Integer
+        Return If(IsNumeric(Detalhe.Valor_Salvar), CInt(Detalhe.Valor_Salvar), 0)
+    End Function
+
+    ''' <summary>Puts the code fields' choices and the sort key of the code into the item before it is written.</summary>
+    Private Sub Detalhes_Para_Linha()
+        Linha.Ordem_Classe = Ordem_Detalhe(Detalhe_Classe)
+        Linha.Ordem_Subclasse = Ordem_Detalhe(Detalhe_Subclasse)
+        Linha.Ordem_Grupo = Ordem_Detalhe(Detalhe_Grupo)
+        Linha.Ordem_Familia = Ordem_Detalhe(Detalhe_Familia)
+        Linha.Ordem_Fabricante = Ordem_Detalhe(Detalhe_Fabricante)
+        Linha.Ordem_Moeda = Ordem_Detalhe(Detalhe_Moeda)
+        Linha.Ordem_Unidade_Venda = Ordem_Detalhe(Detalhe_Unidade_Venda)
+        Linha.Ordem_Pesquisa1 = Ordem_Detalhe(Detalhe_Pesquisa1)
+        Linha.Ordem_Pesquisa2 = Ordem_Detalhe(Detalhe_Pesquisa2)
+        Linha.Ordem_Pesquisa3 = Ordem_Detalhe(Detalhe_Pesquisa3)
+        Linha.Codigo_Ordenacao = Gera_Ordenacao(Linha.Codigo)
+    End Sub
+
+    ''' <summary>
+    ''' The sort key of a product code: a numeric code right-aligned with zeros (so 2 comes before 10), any other code
+    ''' as it is.
+    ''' </summary>
+    Public Shared Function Gera_Ordenacao(Codigo As String) As String
+        Dim Texto = If(Codigo, "").Trim()
+        If Texto <> "" AndAlso Texto.Length <= 20 AndAlso Texto.All(Function(C) Char.IsDigit(C)) Then Return Texto.PadLeft(20, "0"c)
+        Return Texto
+    End Function
+
+    ''' <summary>Gives a new item the next free numeric code.</summary>
+    Public Sub Proximo_Codigo()
+        If Linha Is Nothing Then Exit Sub
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Codigo = Proximo_Codigo_Tabela.Calcular(Contexto, "Prod_Serv", 0, "Codigo", False, 0, "", "")
+            If Codigo > 0 Then Linha.Codigo = Codigo.ToString()
+        End Using
+        Envia_Propriedade_Alterada("Linha")
+    End Sub
+
+    ''' <summary>Runs a command the register gives on the database (e.g. switching a trigger of Prod_Serv off and on).</summary>
+    Public Sub Executa_Comando(Comando As String)
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Contexto.Database.ExecuteSqlCommand(Comando)
+        End Using
+    End Sub
+#End Region
+
 #Region "Abas"
     Private _Controlador_Fracionamento As Classe_ProdServ_Fracionamento
 
@@ -299,9 +427,11 @@ Public Class Classe_ProdServ
         End Get
     End Property
 
-    ''' <summary>Writes the product, its pictures and the fractionings taken out of its tab.</summary>
+    ''' <summary>Writes the product with its code fields, its pictures and the fractionings taken out of its tab.</summary>
     Public Overrides Sub Gravar_Linha()
+        If Linha IsNot Nothing Then Detalhes_Para_Linha()
         MyBase.Gravar_Linha()
+        _Tipo_Inicial = Linha.Tipo
         If _Controlador_Fracionamento IsNot Nothing AndAlso _Controlador_Fracionamento.Ordem_Prod_Serv = Linha.Ordem Then _Controlador_Fracionamento.Gravar_Lista()
         If _Controlador_Fotos IsNot Nothing AndAlso (_Controlador_Fotos.Ordem_Prod_Serv = 0 OrElse _Controlador_Fotos.Ordem_Prod_Serv = Linha.Ordem) Then
             _Controlador_Fotos.Ordem_Prod_Serv = Linha.Ordem
