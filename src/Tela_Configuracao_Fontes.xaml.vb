@@ -236,7 +236,8 @@ Public Class Tela_Configuracao_Fontes : Inherits JaltaRioTela_Acoplavel
 
         ' Looks up the saved setting for this branch, this computer and this printer. If none
         ' exists, a new blank line keeps the chosen printer.
-        If Not Me.Controlador_Fontes.Acha1(Function(F As S9_Classe_Dados.Configuracoes_Fontes_Impressao) F.Ordem_Filial = Filial_Atual.Instancia.Ordem And F.Computador = Maquina.Nome_Maquina And F.Impressora = Old_Impressora, Nothing, True) Then
+        Dim Filial As Integer = Filial_Atual.Instancia.Ordem
+        If Not Me.Controlador_Fontes.Acha1(Function(F As S9_Classe_Dados.Configuracoes_Fontes_Impressao) F.Ordem_Filial = Filial And F.Computador = Maquina.Nome_Maquina And F.Impressora = Old_Impressora, Nothing, True) Then
             Me.Controlador_Fontes.Nova_Linha()
             Me.Controlador_Fontes.Linha.Impressora = Old_Impressora
         End If
