@@ -47,7 +47,7 @@ Partial Public Class Tela_Link_Financeiro_Contas
 
                 Dim Ordem_Pai = 0
 
-                Using ctx As S9DbContext = ContextoFactory.Conectar()
+                Using ctx As S9DbContext = Util.ContextoFactory.Conectar()
 
                     ' When no row has this Ordem, or its Ordem_Pai is empty, Ordem_Pai ends as
                     ' 0 and the filter then looks for Ordem 0.

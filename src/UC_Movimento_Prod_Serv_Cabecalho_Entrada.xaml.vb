@@ -286,7 +286,7 @@ Partial Public Class UC_Movimento_Prod_Serv_Cabecalho_Entrada
     Private Sub Verificar_Preco_Promocional(Ordem_Prod_Serv As Integer)
         ' Both date bounds are inclusive and compared with the user's selected date, not the
         ' clock. The inner join drops promotions whose price table has no matching row.
-        Using Db = ContextoFactory.Conectar
+        Using Db = Util.ContextoFactory.Conectar
             Dim Promocao_Prod_Servs = From Promocao In Db.Set(Of Prod_Serv_Promocao)
                             Join Tabela In Db.Set(Of Tabelas_Preco) On Promocao.Ordem_Tabela_Preco Equals Tabela.Ordem
                             Where Promocao.Ordem_Prod_Serv = Ordem_Prod_Serv And
