@@ -82,6 +82,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2
         Validar_Parcelas(If(Configuracoes Is Nothing, Cartoes_Maxima_Parcelas, Math.Min(Cartoes_Maxima_Parcelas, Configuracoes.Cartoes_Maxima_Parcelas)))
         If Detalhe_Cartao.Valor_Salvar Is Nothing OrElse Val(Detalhe_Cartao.Valor_Salvar) = 0 Then Throw New Campo_Obrigatorio_Branco("Cartão")
         If Cartao_Atual_Bloqueado Then Throw New Campo_Incorreto("Cartão", "Este tipo de cartão não é aceito aqui.")
+        If Tipo_RecPag = Pagar_Receber.Receber Then Verificar_Permissoes(Tipo_Conta)
 
         Dim Faixa As Administradoras_Cartao_Filial_Conta = Nothing
         If Faixas_Cartao IsNot Nothing AndAlso Faixas_Cartao.Count > 0 Then

@@ -61,6 +61,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2
         End If
 
         Dim Tipo = If(Permite_Apenas_Cheques_A_Vista, Tipos_Conta.Cheque_A_Vista, Tipo_Conta)
+        If Tipo_RecPag = Pagar_Receber.Receber Then Verificar_Permissoes(Tipo)
         Dim Numero As Long = CLng(Val(Codigo_Cheque))
         Dim Digitos = Codigo_Cheque.Trim().Length
         For Each Cheque In Gerar_Parcelas(Tipo)

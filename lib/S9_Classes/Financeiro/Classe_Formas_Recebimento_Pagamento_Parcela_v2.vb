@@ -34,6 +34,18 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_v2
         Me.Tipo_RecPag = Tipo_RecPag
     End Sub
 
+    ''' <summary>The forms of payment the customer may buy with (its register's Compra_* fields).</summary>
+    Public ReadOnly Property Permissoes_Cli_For As New Permissoes_Formas_Recebimento
+    ''' <summary>The forms of payment the price tables of the sale allow (off until a sale's tables are given).</summary>
+    Public ReadOnly Property Permissoes_Tabela_Preco As New Permissoes_Formas_Recebimento With {.Validar = False}
+
+    ''' <summary>Raises Campo_Incorreto (field Tipo) when the customer or the sale's price tables do not allow the kind of account Tipo.</summary>
+    Protected Sub Verificar_Permissoes(Tipo As Tipos_Conta)
+        Dim Nome = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Nome(Tipo)
+        If Not Permissoes_Cli_For.Permite(Tipo) Then Throw New Campo_Incorreto("Tipo", "O cliente não pode comprar com " & Nome & ".")
+        If Not Permissoes_Tabela_Preco.Permite(Tipo) Then Throw New Campo_Incorreto("Tipo", "A tabela de preço da venda não permite " & Nome & ".")
+    End Sub
+
     ''' <summary>The installments entered (a screen may hand its own collection to edit).</summary>
     Public Property Lista_Formas_Contas As ObservableCollection(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)
         Get
@@ -159,6 +171,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_v2
     ''' Conta_Prevista.
     ''' </summary>
     Public Sub Adiciona_Parcelamento()
+        If Tipo_RecPag = Pagar_Receber.Receber Then Verificar_Permissoes(Tipo_Parcelamento)
         Validar_Parcelas(If(Configuracoes Is Nothing, 0, Configuracoes.Parcelamento_Maxima_Parcelas),
                          If(Configuracoes Is Nothing, 0, Configuracoes.Parcelamento_Maxima_Dias))
         For Each Parcela In Gerar_Parcelas(Tipo_Parcelamento)
