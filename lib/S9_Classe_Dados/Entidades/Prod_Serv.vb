@@ -5,6 +5,7 @@ Imports JaltaRio_Classe_Dados
 ''' </summary>
 Public Class Prod_Serv
     Inherits Prod_Serv_Busca
+    Implements IProd_Serv
 
     Private _Apelido As String
     Public Property Apelido As String
@@ -394,6 +395,30 @@ Public Class Prod_Serv
         Set(value As Boolean)
             SetProperty(_Bloqueado_Venda, value)
         End Set
+    End Property
+
+    Private ReadOnly Property IProd_Serv_Ordem As Integer Implements IProd_Serv.Ordem
+        Get
+            Return Ordem
+        End Get
+    End Property
+
+    Private ReadOnly Property IProd_Serv_Nome As String Implements IProd_Serv.Nome
+        Get
+            Return Nome
+        End Get
+    End Property
+
+    Private ReadOnly Property IProd_Serv_Tipo As String Implements IProd_Serv.Tipo
+        Get
+            Return Tipo
+        End Get
+    End Property
+
+    Private ReadOnly Property IProd_Serv_Qtde_Fracionada_Casas_Decimais As Decimal Implements IProd_Serv.Qtde_Fracionada_Casas_Decimais
+        Get
+            Return Qtde_Fracionada_Casas_Decimais
+        End Get
     End Property
 
 End Class
