@@ -210,6 +210,32 @@ Public Class Classe_Funcionarios
         End Get
     End Property
 
+    Private _Controlador_Filiais_Permitido As Classe_Funcionarios_Filiais(Of View_Funcionarios_Filiais_Permitido)
+    Private _Controlador_Filiais_Restrito As Classe_Funcionarios_Filiais(Of View_Funcionarios_Filiais_Restrito)
+
+    ''' <summary>The branches the employee of the row may log into besides those Filial_Todas gives.</summary>
+    Public ReadOnly Property Controlador_Filiais_Permitido As Classe_Funcionarios_Filiais(Of View_Funcionarios_Filiais_Permitido)
+        Get
+            If _Controlador_Filiais_Permitido Is Nothing Then _Controlador_Filiais_Permitido = New Classe_Funcionarios_Filiais(Of View_Funcionarios_Filiais_Permitido)(True)
+            Return _Controlador_Filiais_Permitido
+        End Get
+    End Property
+
+    ''' <summary>The branches the employee of the row may not log into.</summary>
+    Public ReadOnly Property Controlador_Filiais_Restrito As Classe_Funcionarios_Filiais(Of View_Funcionarios_Filiais_Restrito)
+        Get
+            If _Controlador_Filiais_Restrito Is Nothing Then _Controlador_Filiais_Restrito = New Classe_Funcionarios_Filiais(Of View_Funcionarios_Filiais_Restrito)(False)
+            Return _Controlador_Filiais_Restrito
+        End Get
+    End Property
+
+    ''' <summary>Writes the employee, and the lists of branches allowed and restricted that were read.</summary>
+    Public Overrides Sub Gravar_Linha()
+        MyBase.Gravar_Linha()
+        If _Controlador_Filiais_Permitido IsNot Nothing Then _Controlador_Filiais_Permitido.Gravar(Linha.Ordem)
+        If _Controlador_Filiais_Restrito IsNot Nothing Then _Controlador_Filiais_Restrito.Gravar(Linha.Ordem)
+    End Sub
+
 #Region "Detalhes"
     Private _Detalhe_Filial As Detalhes_Sub_Tabela(Of Filiais)
     Private _Detalhe_Cli_For As Detalhes_Sub_Tabela(Of Cli_For)
