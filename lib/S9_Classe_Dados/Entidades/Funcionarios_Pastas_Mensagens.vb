@@ -3,7 +3,8 @@ Imports System.ComponentModel.DataAnnotations.Schema
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
-''' Row of the table Funcionarios_Pastas_Mensagens.
+''' Row of the table Funcionarios_Pastas_Mensagens: a message folder of an employee, by name (the copies of the messages
+''' keep the name of their folder).
 ''' </summary>
 Public Class Funcionarios_Pastas_Mensagens
     Inherits BindableBase
@@ -15,6 +16,17 @@ Public Class Funcionarios_Pastas_Mensagens
         End Get
         Set(value As Integer)
             SetProperty(_Ordem, value)
+        End Set
+    End Property
+
+    Private _Ordem_Funcionario As Integer
+    ''' <summary>The employee whose folder it is.</summary>
+    Public Property Ordem_Funcionario As Integer
+        Get
+            Return _Ordem_Funcionario
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Funcionario, value)
         End Set
     End Property
 

@@ -142,6 +142,22 @@ Public Class Classe_Mensagens
         Return Contexto_Linha.Set(Of View_Mensagens_Funcionarios)().Count(Function(C) C.Ordem_Funcionario = Funcionario AndAlso C.Pasta = Pasta AndAlso Not C.Lida)
     End Function
 
+    ''' <summary>How many of the user's copies are in the folder.</summary>
+    Public Function Buscar_Contagem(Pasta As String) As Integer
+        Dim Funcionario = Ordem_Usuario_Atual()
+        Return Contexto_Linha.Set(Of View_Mensagens_Funcionarios)().Count(Function(C) C.Ordem_Funcionario = Funcionario AndAlso C.Pasta = Pasta)
+    End Function
+
+    Private _Controlador_Pastas As Classe_Funcionarios_Pastas_Mensagens
+
+    ''' <summary>The user's own folders (folders manager, settings), made when first asked.</summary>
+    Public ReadOnly Property Controlador_Pastas As Classe_Funcionarios_Pastas_Mensagens
+        Get
+            If _Controlador_Pastas Is Nothing Then _Controlador_Pastas = New Classe_Funcionarios_Pastas_Mensagens
+            Return _Controlador_Pastas
+        End Get
+    End Property
+
     ''' <summary>Each listed message shows its copies and the folder of the user's copy.</summary>
     Private Sub Preparar_Lista()
         If Lista Is Nothing Then Exit Sub
