@@ -44,11 +44,45 @@ Public Class Classe_Movimento_Item_Serie
         Return _Lista_Utilizados.Any(Function(L) String.Equals(L.Serie, If(Texto, "").Trim, StringComparison.OrdinalIgnoreCase))
     End Function
 
+    ''' <summary>
+    ''' Set by the exit panels when the serial number must be one of the product's available ones
+    ''' (Gravar_Linha then refuses a serial number Localiza did not find).
+    ''' </summary>
+    Public Property Verificar_Configuracao As Boolean
+
+    ''' <summary>
+    ''' Makes the typed text the serial number being entered and looks it up among the product's serial
+    ''' numbers: an entry brings in one the product does not have yet; an exit takes one the product has
+    ''' available (its key is kept). True when the serial number fits.
+    ''' </summary>
+    Public Function Localiza(Texto As String, Tela_Entrada As Boolean) As Boolean
+        Dim Serie = If(Texto, "").Trim
+        If _Linha Is Nothing Then Nova_Linha()
+        _Linha.Serie = Serie
+        _Linha.Ordem_Prod_Serv_Serie = 0
+        If Serie = "" Then Return False
+        Dim Ordem_Prod_Serv As Integer? = _Item.Linha_Banco_Dados.Ordem_Prod_Serv
+        Dim Existente As Prod_Serv_Serie
+        Using Contexto As New S9DbContext(S9DbContext.Conexao)
+            Existente = Contexto.Set(Of Prod_Serv_Serie)().FirstOrDefault(Function(S) S.Ordem_Prod_Serv = Ordem_Prod_Serv AndAlso S.Serie = Serie)
+        End Using
+        Return Serie_Serve(Existente, Tela_Entrada)
+    End Function
+
+    ''' <summary>Whether a serial number found (or Nothing) fits an entry or an exit; an exit keeps its key.</summary>
+    Public Function Serie_Serve(Existente As Prod_Serv_Serie, Tela_Entrada As Boolean) As Boolean
+        If Tela_Entrada Then Return Existente Is Nothing
+        If Existente Is Nothing OrElse Not Existente.Disponivel Then Return False
+        If _Linha IsNot Nothing Then _Linha.Ordem_Prod_Serv_Serie = Existente.Ordem
+        Return True
+    End Function
+
     ''' <summary>Adds the serial number being entered to the item.</summary>
     Public Sub Gravar_Linha()
         If _Linha Is Nothing OrElse String.IsNullOrWhiteSpace(_Linha.Serie) Then Throw New Campo_Obrigatorio_Branco("Serie")
         If _Lista_Utilizados.Contains(_Linha) Then Exit Sub
         If Localiza(_Linha.Serie) Then Throw New Campo_Incorreto("Serie", "O item já possui a série " & _Linha.Serie & ".")
+        If Verificar_Configuracao AndAlso _Linha.Ordem_Prod_Serv_Serie = 0 Then Throw New Campo_Incorreto("Serie", "A série " & _Linha.Serie & " não está disponível para este produto.")
         _Linha.Ordem_Movimento = _Item.Linha_Banco_Dados.Ordem_Movimento
         _Lista_Utilizados.Add(_Linha)
     End Sub
