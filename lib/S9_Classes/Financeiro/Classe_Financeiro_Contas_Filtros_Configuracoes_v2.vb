@@ -47,6 +47,24 @@ Public Class Classe_Financeiro_Contas_Filtros_Configuracoes_v2
         Next
     End Sub
 
+    ''' <summary>
+    ''' Offers the filter fields again after Campos_Remover changed: a chosen field that was removed gives its
+    ''' place to the first field still offered and not chosen yet.
+    ''' </summary>
+    Public Sub Atualiza_Filtro_Pesquisa()
+        Dim Livres = Campos.Where(Function(C) C <> Campo1 AndAlso C <> Campo2 AndAlso C <> Campo3).ToList()
+        Dim Substituto = Function(Atual As Itens_Filtro_Pesquisa) As Itens_Filtro_Pesquisa
+                             If Not Campos_Remover.Contains(Atual) OrElse Livres.Count = 0 Then Return Atual
+                             Dim Novo = Livres(0)
+                             Livres.RemoveAt(0)
+                             Return Novo
+                         End Function
+        Campo1 = Substituto(Campo1)
+        Campo2 = Substituto(Campo2)
+        Campo3 = Substituto(Campo3)
+        Envia_Propriedade_Alterada("Campos")
+    End Sub
+
     Public Property Campo1 As Itens_Filtro_Pesquisa
         Get
             Return _Campo1
