@@ -16,4 +16,44 @@ Public Class View_Prod_Serv_Similares
         End Set
     End Property
 
+    Private _Ordem_Prod_Serv As Integer
+    Public Property Ordem_Prod_Serv As Integer
+        Get
+            Return _Ordem_Prod_Serv
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Prod_Serv, value)
+        End Set
+    End Property
+
+    Private _Ordem_Prod_Serv_Similar As Integer
+    Public Property Ordem_Prod_Serv_Similar As Integer
+        Get
+            Return _Ordem_Prod_Serv_Similar
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Prod_Serv_Similar, value)
+        End Set
+    End Property
+
+    Private _Codigo As String
+    Public Property Codigo As String
+        Get
+            Return _Codigo
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo, value)
+        End Set
+    End Property
+
+    Private _Nome As String
+    Public Property Nome As String
+        Get
+            Return _Nome
+        End Get
+        Set(value As String)
+            SetProperty(_Nome, value)
+        End Set
+    End Property
+
 End Class

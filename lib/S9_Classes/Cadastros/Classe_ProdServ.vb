@@ -427,12 +427,30 @@ Public Class Classe_ProdServ
         End Get
     End Property
 
-    ''' <summary>Writes the product with its code fields, its pictures and the fractionings taken out of its tab.</summary>
+    Private _Controlador_Similares As Classe_ProdServ_Similares
+
+    ''' <summary>The similar products of the current product, read when first asked for them.</summary>
+    Public ReadOnly Property Controlador_Similares As Classe_ProdServ_Similares
+        Get
+            Dim Ordem = If(Linha Is Nothing, 0, Linha.Ordem)
+            If _Controlador_Similares Is Nothing OrElse _Controlador_Similares.Ordem_Prod_Serv <> Ordem Then
+                _Controlador_Similares = New Classe_ProdServ_Similares(Ordem)
+                If Ordem <> 0 Then _Controlador_Similares.Pesquisar()
+            End If
+            Return _Controlador_Similares
+        End Get
+    End Property
+
+    ''' <summary>Writes the product with its code fields, its pictures, its similar products and the fractionings taken out of its tab.</summary>
     Public Overrides Sub Gravar_Linha()
         If Linha IsNot Nothing Then Detalhes_Para_Linha()
         MyBase.Gravar_Linha()
         _Tipo_Inicial = Linha.Tipo
         If _Controlador_Fracionamento IsNot Nothing AndAlso _Controlador_Fracionamento.Ordem_Prod_Serv = Linha.Ordem Then _Controlador_Fracionamento.Gravar_Lista()
+        If _Controlador_Similares IsNot Nothing AndAlso (_Controlador_Similares.Ordem_Prod_Serv = 0 OrElse _Controlador_Similares.Ordem_Prod_Serv = Linha.Ordem) Then
+            _Controlador_Similares.Ordem_Prod_Serv = Linha.Ordem
+            _Controlador_Similares.Gravar_Lista()
+        End If
         If _Controlador_Fotos IsNot Nothing AndAlso (_Controlador_Fotos.Ordem_Prod_Serv = 0 OrElse _Controlador_Fotos.Ordem_Prod_Serv = Linha.Ordem) Then
             _Controlador_Fotos.Ordem_Prod_Serv = Linha.Ordem
             _Controlador_Fotos.Gravar_Fotos()
