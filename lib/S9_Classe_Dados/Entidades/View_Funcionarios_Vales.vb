@@ -36,4 +36,15 @@ Public Class View_Funcionarios_Vales
         End Set
     End Property
 
+    ''' <summary>The employee the voucher was given to.</summary>
+    Private _Ordem_Funcionario As Integer
+    Public Property Ordem_Funcionario As Integer
+        Get
+            Return _Ordem_Funcionario
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Funcionario, value)
+        End Set
+    End Property
+
 End Class
