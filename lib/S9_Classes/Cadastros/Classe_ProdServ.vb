@@ -376,6 +376,15 @@ Public Class Classe_ProdServ
         Envia_Propriedade_Alterada("Linha")
     End Sub
 
+    ''' <summary>Whether some movement moved the product in a fractional quantity (read on another thread).</summary>
+    Public Function Existem_Movimentacoes_Fracionadas(Ordem_Prod_Serv As Integer) As Task(Of Boolean)
+        Return Task.Run(Function()
+                            Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+                                Return Contexto.Set(Of View_Movimento_Prod_Serv)().Any(Function(I) I.Ordem_Prod_Serv = Ordem_Prod_Serv AndAlso I.Quantidade <> Math.Truncate(I.Quantidade))
+                            End Using
+                        End Function)
+    End Function
+
     ''' <summary>Runs a command the register gives on the database (e.g. switching a trigger of Prod_Serv off and on).</summary>
     Public Sub Executa_Comando(Comando As String)
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
