@@ -56,4 +56,15 @@ Public Class View_Financeiro_Contas_Busca_Conta_Caderno
         End Set
     End Property
 
+    ''' <summary>The customer whose account book it is.</summary>
+    Private _Ordem_Cli_For As Integer
+    Public Property Ordem_Cli_For As Integer
+        Get
+            Return _Ordem_Cli_For
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Cli_For, value)
+        End Set
+    End Property
+
 End Class

@@ -26,4 +26,25 @@ Public Class View_Financeiro_Credito
         End Set
     End Property
 
+    Private _Ordem_Filial As Integer
+    Public Property Ordem_Filial As Integer
+        Get
+            Return _Ordem_Filial
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Filial, value)
+        End Set
+    End Property
+
+    ''' <summary>The account the credit entry made or settled.</summary>
+    Private _Ordem_Financeiro_Contas As Integer
+    Public Property Ordem_Financeiro_Contas As Integer
+        Get
+            Return _Ordem_Financeiro_Contas
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Financeiro_Contas, value)
+        End Set
+    End Property
+
 End Class
