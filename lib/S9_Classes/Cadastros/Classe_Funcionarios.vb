@@ -229,11 +229,32 @@ Public Class Classe_Funcionarios
         End Get
     End Property
 
-    ''' <summary>Writes the employee, and the lists of branches allowed and restricted that were read.</summary>
+    Private _Controlador_Op_Entradas As Classe_Funcionarios_Operacoes(Of View_Funcionarios_Operacoes_Entrada)
+    Private _Controlador_Op_Saidas As Classe_Funcionarios_Operacoes(Of View_Funcionarios_Operacoes_Saida)
+
+    ''' <summary>The entry operations the employee of the row may use when his operations are limited.</summary>
+    Public ReadOnly Property Controlador_Op_Entradas As Classe_Funcionarios_Operacoes(Of View_Funcionarios_Operacoes_Entrada)
+        Get
+            If _Controlador_Op_Entradas Is Nothing Then _Controlador_Op_Entradas = New Classe_Funcionarios_Operacoes(Of View_Funcionarios_Operacoes_Entrada)("E")
+            Return _Controlador_Op_Entradas
+        End Get
+    End Property
+
+    ''' <summary>The exit operations the employee of the row may use when his operations are limited.</summary>
+    Public ReadOnly Property Controlador_Op_Saidas As Classe_Funcionarios_Operacoes(Of View_Funcionarios_Operacoes_Saida)
+        Get
+            If _Controlador_Op_Saidas Is Nothing Then _Controlador_Op_Saidas = New Classe_Funcionarios_Operacoes(Of View_Funcionarios_Operacoes_Saida)("S")
+            Return _Controlador_Op_Saidas
+        End Get
+    End Property
+
+    ''' <summary>Writes the employee, and the lists of branches and operations that were read.</summary>
     Public Overrides Sub Gravar_Linha()
         MyBase.Gravar_Linha()
         If _Controlador_Filiais_Permitido IsNot Nothing Then _Controlador_Filiais_Permitido.Gravar(Linha.Ordem)
         If _Controlador_Filiais_Restrito IsNot Nothing Then _Controlador_Filiais_Restrito.Gravar(Linha.Ordem)
+        If _Controlador_Op_Entradas IsNot Nothing Then _Controlador_Op_Entradas.Gravar(Linha.Ordem)
+        If _Controlador_Op_Saidas IsNot Nothing Then _Controlador_Op_Saidas.Gravar(Linha.Ordem)
     End Sub
 
 #Region "Detalhes"
