@@ -4,4 +4,17 @@
 ''' </summary>
 Public Class Tela_Busca_Simples
     Inherits JaltaRioControls.JaltaRioTela_Acoplavel
+
+    ''' <summary>The labels of the markup are bound by number to the code's own string table, which the first
+    ''' commit does not hold and which is not rebuilt: this table holds none of its texts, so every number gives
+    ''' an empty string and those labels stay blank.</summary>
+    Public Shared ReadOnly Property Recursos As New Tabela_Recursos
+
+    Public Class Tabela_Recursos
+        Default Public ReadOnly Property Item(Numero As Integer) As String
+            Get
+                Return ""
+            End Get
+        End Property
+    End Class
 End Class

@@ -25,6 +25,19 @@ Public Class S9Classe_Dados(Of Entidade As {Class, New})
         Salvar(Contexto_Lista, False)
     End Sub
 
+    ''' <summary>
+    ''' Searches the rows matching the text (an empty text lists them all) through the data class's own simple
+    ''' search (IClasse_Dados_Busca_Simples); a data class without one runs its whole search from the first page.
+    ''' </summary>
+    Public Overloads Sub Pesquisar(Texto As String)
+        Dim Busca_Simples As IClasse_Dados_Busca_Simples = TryCast(Me, IClasse_Dados_Busca_Simples)
+        If Busca_Simples Is Nothing Then
+            Pesquisar()
+        Else
+            Busca_Simples.Pesquisar(Texto)
+        End If
+    End Sub
+
     ''' <summary>The date and time of the database server.</summary>
     Public Function MSSQL_GetDate() As Date
         Return Contexto_Linha.MSSQL_GetDate()
