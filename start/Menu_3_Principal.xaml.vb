@@ -86,6 +86,7 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "CF-e Emitidos (SAT)", "Relatorio_SAT_CFe_Emitidos", Function() New Tela_Relatorio_SAT_CFe_Emitidos)
         Entrada(SubMenu_Relatorios, "Comparativo de Vendas entre Filiais", "Relatorio_Comparativo_Vendas", Function() New Tela_Rel_Comparativo_Vendas)
         Entrada(SubMenu_Relatorios, "Demonstrativo de Resultados", "Relatorio_Demonstrativo_Resultado", Function() New Tela_Rel_Demonstrativo_Resultado)
+        Entrada(SubMenu_Relatorios, "Saldos de Crédito", "Relatorio_Saldos_Credito", Function() New Tela_Rel_Saldos_Credito("Saldos de Crédito", S9_Ambiente.Enumerador.Financeiro.Tela_De_Origem.Clientes))
     End Sub
 
     Private Shared Function Controlador_Geral() As S9_Classes.Classe_Geral
