@@ -24,6 +24,9 @@ Public Class Classe_Configuracoes_Email_Layout
         Return If(Tipo Is Nothing, "", Tipo.ToString())
     End Function
 
+    ''' <summary>The e-mail permissions the layout is edited under (given by the sending screen; none: the layouts screen's own).</summary>
+    Public Property Permissoes As Permissoes_Email
+
     ''' <summary>The system fields marked on the layout being edited.</summary>
     Public ReadOnly Property Campos_Marcados As New List(Of String)
 
@@ -97,9 +100,11 @@ Public Class Classe_Configuracoes_Email_Layout
 
     ''' <summary>
     ''' Checks the layout and, when Gravar, writes it (Gravar False: the sending screen only takes the layout, nothing is
-    ''' written). Tornar_Padrao: the layout becomes its kind's default, the other one losing it.
+    ''' written). Tornar_Padrao: the layout becomes its kind's default, the other one losing it. Refused when the e-mail
+    ''' permissions given do not let the user change the e-mail.
     ''' </summary>
     Public Overloads Sub Gravar_Linha(Gravar As Boolean, Optional Tornar_Padrao As Boolean = False)
+        If Permissoes IsNot Nothing AndAlso Not Permissoes.PERMITE_ALTERAR_EMAIL Then Throw New Campo_Incorreto("Layout", "O funcionário não tem permissão para alterar o e-mail.")
         Validar(Linha)
         Linha.Nome_Configuracao = Linha.Nome_Configuracao.Trim()
         If Verifica_Se_Ja_Existe(Linha.Codigo_Configuracao, Linha.Nome_Configuracao) Then Throw New Campo_Incorreto("Nome", "O nome digitado já está em uso por outra configuração.")
