@@ -450,6 +450,27 @@ Public Class Classe_ProdServ
         End Get
     End Property
 
+    ''' <summary>
+    ''' Reads again the content of a tab of the register (named after its panel: photos, promotions, fractioning, similar
+    ''' products; any other tab: the item's code fields) for the current item; False when there is no stored item.
+    ''' </summary>
+    Public Function Carregar_Conteudo_Abas(Nome_Aba As String) As Boolean
+        If Linha Is Nothing OrElse Linha.Ordem = 0 Then Return False
+        Dim Nome = If(Nome_Aba, "")
+        If Nome.Contains("Foto") Then
+            Controlador_Fotos.Pesquisar()
+        ElseIf Nome.Contains("Promo") Then
+            Controlador_Promocional.Pesquisar(True)
+        ElseIf Nome.Contains("Fracion") Then
+            Controlador_Fracionamento.Pesquisar()
+        ElseIf Nome.Contains("Similar") Then
+            Controlador_Similares.Pesquisar()
+        Else
+            Envia_Propriedade_Detalhes(True)
+        End If
+        Return True
+    End Function
+
     ''' <summary>Writes the product with its code fields, its pictures, its similar products and the fractionings taken out of its tab.</summary>
     Public Overrides Sub Gravar_Linha()
         If Linha IsNot Nothing Then Detalhes_Para_Linha()
