@@ -1,7 +1,8 @@
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
-''' Row of the table Funcionarios_Fotos.
+''' Row of the table Funcionarios_Fotos: one of the photos of an employee (Posicao 0 to 4, 0 the
+''' main one; Imagem: JPEG as base 64 text).
 ''' </summary>
 Public Class Funcionarios_Fotos
     Inherits BindableBase
@@ -33,6 +34,16 @@ Public Class Funcionarios_Fotos
         End Get
         Set(value As String)
             SetProperty(_Posicao, value)
+        End Set
+    End Property
+
+    Private _Ordem_Funcionario As Integer
+    Public Property Ordem_Funcionario As Integer
+        Get
+            Return _Ordem_Funcionario
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Funcionario, value)
         End Set
     End Property
 

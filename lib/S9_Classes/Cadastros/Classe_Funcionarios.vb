@@ -248,14 +248,82 @@ Public Class Classe_Funcionarios
         End Get
     End Property
 
-    ''' <summary>Writes the employee, and the lists of branches and operations that were read.</summary>
+    ''' <summary>Writes the employee, the lists of branches and operations that were read, and the photos changed.</summary>
     Public Overrides Sub Gravar_Linha()
         MyBase.Gravar_Linha()
         If _Controlador_Filiais_Permitido IsNot Nothing Then _Controlador_Filiais_Permitido.Gravar(Linha.Ordem)
         If _Controlador_Filiais_Restrito IsNot Nothing Then _Controlador_Filiais_Restrito.Gravar(Linha.Ordem)
         If _Controlador_Op_Entradas IsNot Nothing Then _Controlador_Op_Entradas.Gravar(Linha.Ordem)
         If _Controlador_Op_Saidas IsNot Nothing Then _Controlador_Op_Saidas.Gravar(Linha.Ordem)
+        Gravar_Fotos()
     End Sub
+
+#Region "Fotos"
+    Private _Fotos As List(Of Funcionarios_Fotos)
+    Private _Fotos_Ordem As Integer = -1
+    Private ReadOnly _Fotos_Removidas As New List(Of Funcionarios_Fotos)
+
+    ''' <summary>The photos of the employee of the row (read once per employee).</summary>
+    Private Function Fotos() As List(Of Funcionarios_Fotos)
+        Dim Ordem = If(Linha Is Nothing, 0, Linha.Ordem)
+        If _Fotos Is Nothing OrElse _Fotos_Ordem <> Ordem Then
+            _Fotos_Ordem = Ordem
+            _Fotos_Removidas.Clear()
+            _Fotos = Fotos_Do_Funcionario(Ordem)
+        End If
+        Return _Fotos
+    End Function
+
+    Private Function Fotos_Do_Funcionario(Ordem As Integer) As List(Of Funcionarios_Fotos)
+        If Ordem = 0 Then Return New List(Of Funcionarios_Fotos)
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Return Contexto.Set(Of Funcionarios_Fotos)().AsNoTracking().Where(Function(F) F.Ordem_Funcionario = Ordem).ToList()
+        End Using
+    End Function
+
+    ''' <summary>Puts Imagem (JPEG as base 64 text) at the position of the employee's photos; written with the row.</summary>
+    Public Sub Altera_Foto(Posicao As Integer, Imagem As String)
+        Dim Foto = Fotos().FirstOrDefault(Function(F) F.Posicao = CStr(Posicao))
+        If Foto Is Nothing Then
+            Foto = New Funcionarios_Fotos With {.Posicao = CStr(Posicao)}
+            Fotos().Add(Foto)
+        End If
+        Foto.Imagem = Imagem
+    End Sub
+
+    ''' <summary>Takes the photo of the position out; deleted with the row.</summary>
+    Public Sub Remove_Foto(Posicao As Integer)
+        Dim Foto = Fotos().FirstOrDefault(Function(F) F.Posicao = CStr(Posicao))
+        If Foto Is Nothing Then Exit Sub
+        Fotos().Remove(Foto)
+        If Foto.Ordem <> 0 Then _Fotos_Removidas.Add(Foto)
+    End Sub
+
+    ''' <summary>The bytes of the photo at the position, of the employee Ordem_Funcionario (0: of the row); none when there is no photo.</summary>
+    Public Function Retorna_Foto(Posicao As Integer, Ordem_Funcionario As Integer) As Byte()
+        Dim Lista_Fotos = If(Ordem_Funcionario = 0 OrElse (Linha IsNot Nothing AndAlso Linha.Ordem = Ordem_Funcionario), Fotos(), Fotos_Do_Funcionario(Ordem_Funcionario))
+        Dim Foto = Lista_Fotos.FirstOrDefault(Function(F) F.Posicao = CStr(Posicao))
+        If Foto Is Nothing OrElse String.IsNullOrEmpty(Foto.Imagem) Then Return New Byte() {}
+        Return Convert.FromBase64String(Foto.Imagem)
+    End Function
+
+    Private Sub Gravar_Fotos()
+        ' Only the photos read for this employee (or for the new row just written).
+        If _Fotos Is Nothing OrElse (_Fotos_Ordem <> 0 AndAlso _Fotos_Ordem <> Linha.Ordem) Then Exit Sub
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            For Each Foto In _Fotos_Removidas
+                Contexto.Entry(Foto).State = EntityState.Deleted
+            Next
+            For Each Foto In _Fotos
+                Foto.Ordem_Funcionario = Linha.Ordem
+                Contexto.Entry(Foto).State = If(Foto.Ordem = 0, EntityState.Added, EntityState.Modified)
+            Next
+            Contexto.SaveChanges()
+        End Using
+        _Fotos_Removidas.Clear()
+        _Fotos_Ordem = Linha.Ordem
+    End Sub
+#End Region
 
 #Region "Detalhes"
     Private _Detalhe_Filial As Detalhes_Sub_Tabela(Of Filiais)
