@@ -42,7 +42,7 @@ Partial Public Class Tela_Busca_Simples(Of Tipo_Contexto As S9DbContext,
     ''' (Ultimos_Acessados_Titulo names that list). The panels of the screen go in their places: the filter, the
     ''' additional panel (titled Titulo_UC_Adicional), the side tabs, the simple filter, the additional buttons, the
     ''' expander header and the additional content. Callback_Inicializacao creates the edit screen in place of its
-    ''' parameterless constructor. Controlador: the data controller searched (a new one when none is given).
+    ''' parameterless constructor. Permissoes_Usuario: the user's permissions on the screen. Controlador: the data controller searched (a new one when none is given).
     ''' </summary>
     Public Sub New(Titulo As String,
                    Nomes_Templates As String(),
@@ -51,7 +51,7 @@ Partial Public Class Tela_Busca_Simples(Of Tipo_Contexto As S9DbContext,
                    Optional Nome_Campo_Relevante As String = "",
                    Optional UserControl_Filtro As UserControl = Nothing,
                    Optional UserControl_Adicional As UserControl = Nothing,
-                   Optional UserControl_Abas_Laterais As UserControl = Nothing,
+                   Optional Callback_Inicializacao As Func(Of Tipo_Tela_Edicao) = Nothing,
                    Optional Usar_Wrap_Panel As Boolean = False,
                    Optional Focar_UC_Filtro_Simples As Boolean = False,
                    Optional UserControl_Filtro_Simples As UserControl = Nothing,
@@ -59,7 +59,7 @@ Partial Public Class Tela_Busca_Simples(Of Tipo_Contexto As S9DbContext,
                    Optional Ultimos_Acessados_Titulo As String = "",
                    Optional UserControl_Botoes_Adicionais As UserControl = Nothing,
                    Optional Permite_Arrastar As Boolean = True,
-                   Optional Callback_Inicializacao As Func(Of Tipo_Tela_Edicao) = Nothing,
+                   Optional UserControl_Abas_Laterais As UserControl = Nothing,
                    Optional Recentes_Salva_Busca As Boolean = False,
                    Optional Versao_Shop As Ambiente.Versao_Shop = Ambiente.Versao_Shop.Todas,
                    Optional Controlador As Classe_Dados = Nothing,
