@@ -146,6 +146,55 @@ Public Class Classe_Cli_For
         End Get
     End Property
 
+    Private _Controlador_Busca_Permissoes As Classe_Cli_For_Busca_Permissoes
+
+    ''' <summary>The permissions of the user on the search of the register (read on first use).</summary>
+    Public ReadOnly Property Controlador_Busca_Permissoes As Classe_Cli_For_Busca_Permissoes
+        Get
+            If _Controlador_Busca_Permissoes Is Nothing Then _Controlador_Busca_Permissoes = New Classe_Cli_For_Busca_Permissoes(Ambiente.Usuario_Atual.Instancia.Ordem)
+            Return _Controlador_Busca_Permissoes
+        End Get
+    End Property
+
+    Private _Controlador_Mala As Classe_Cli_For_Mala
+
+    ''' <summary>The mailing groups of the row (Acha_Mala_Direta lists them).</summary>
+    Public ReadOnly Property Controlador_Mala As Classe_Cli_For_Mala
+        Get
+            If _Controlador_Mala Is Nothing Then _Controlador_Mala = New Classe_Cli_For_Mala
+            Return _Controlador_Mala
+        End Get
+    End Property
+
+    ''' <summary>Lists the mailing groups of the current row (Atualizar: read again from the database).</summary>
+    Public Sub Acha_Mala_Direta(Optional Atualizar As Boolean = False)
+        Controlador_Mala.Pesquisar(If(Linha Is Nothing, 0, Linha.Ordem), Atualizar)
+    End Sub
+
+    ''' <summary>
+    ''' Puts the saved row on the mailing list (name, phone and address). Throws Campo_Incorreto when
+    ''' the row is not saved or is on the list already.
+    ''' </summary>
+    Public Sub Inclui_Cliente_Mala_Direta()
+        If Linha Is Nothing OrElse Linha.Ordem = 0 Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Incorreto("Mala Direta", "Grave o cadastro antes de incluí-lo na mala direta.")
+        Dim Ordem = Linha.Ordem
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID, False)
+            Dim Mala = Contexto.Set(Of View_Mala_Direta_Manutencao)()
+            If Mala.Any(Function(M) M.Ordem_Cli_For = Ordem) Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Incorreto("Mala Direta", "Este registro já está na mala direta.")
+            Mala.Add(New View_Mala_Direta_Manutencao With {.Ordem_Cli_For = Ordem, .Nome = Linha.Nome, .Telefone = Linha.Fone_1,
+                     .Endereco = Linha.Endereco, .Bairro = Linha.Bairro, .Cidade = Linha.Cidade, .UF = Linha.Estado, .CEP = Linha.CEP})
+            Contexto.SaveChanges()
+        End Using
+    End Sub
+
+    ''' <summary>Gives the saved row its first contact: itself, by its name and first phone.</summary>
+    Public Sub Gravar_Primeiro_Contato()
+        Controlador_Contatos.Nova_Linha(Linha.Ordem)
+        Controlador_Contatos.Linha.Nome = Linha.Nome
+        Controlador_Contatos.Linha.Telefone = Linha.Fone_1
+        Controlador_Contatos.Gravar_Linha()
+    End Sub
+
 #Region "Filtros"
     Public Property Controlador_Filtro As Classe_Configuracoes_Filtros_Cli_For
         Get
