@@ -267,7 +267,7 @@ Public Class CostCenterScreen
         Dim Dialogo As Dialogo
 
         If Lista_Divisao_Custos_Departamento.SelectedItems.Count = 0 Then
-            Call New Dialogo(Tela_Raiz,
+            Dialogo = New Dialogo(Tela_Raiz,
                         Tela_Em_Si,
                         "Remover",
                         "Selecione ao menos um departamento para remover.",
@@ -678,7 +678,7 @@ Public Class CostCenterScreen
 
             e.Ocorreu_Erro = True
             Me.Codigo.Mensagem_Erro = ex.Frase_Geral_Codigo
-            Call New Dialogo(Tela_Raiz,
+            Dialogo.Exibir(Tela_Raiz,
                              Tela_Em_Si,
                              "Atenção",
                              ex.Frase_Geral_Codigo,

@@ -50,6 +50,7 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Cadastros, "Apagar Tabela de Preço", "Apagar_Tabela_Preco", Function() New Tela_Apagar_Tabela_Preco)
         Entrada(Menu_Principal.Cadastros, "Inativar Clientes", "Inativar_Clientes", Function() New Tela_Rotina_Inativar_Cliente)
         Entrada(Menu_Principal.Cadastros, "Plano de Contas Nível 1", "Plano_Contas1", Function() New Tela_Plano_Contas_Nivel1_Basico)
+        Entrada(Menu_Principal.Cadastros, "Centro de Custos - Busca", "Centro_Custo", Function() New Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Centro_Custo, S9_Classe_Dados.Centro_Custo, S9_Classes.Classe_Centro_Custo, CostCenterScreen)("Centro de Custos - Busca", {"Busca_Simples_Centro_Custos", "Busca_Completa_Centro_Custos"}, "", "Estilo_Borda_Externa_Financeiro", "Nome", Nothing, Nothing, Nothing, False, False, Nothing, "", "Últimos Acessados", Nothing, True, Nothing, False, Ambiente.Versao_Shop.Normal))
         Entrada(SubMenu_Cad_ProdServ, "Alterar Dados", "Alterar_Dados", Function() New Tela_ProdServ_Alteracoes)
 
         Dim Item_Informacoes As New JaltaRioMenu_Principal_Item With {.Header = "Informações"}

@@ -34,11 +34,13 @@ Partial Public Module Funcoes_Util_Dados
                           Optional Aguardar As Boolean = False,
                           Optional Buscados As String = Nothing,
                           Optional Filial_Ordem As Integer? = Nothing,
-                          Optional _Forcar_Grava_Filial As Integer? = Nothing)
+                          Optional _Forcar_Grava_Filial As Integer? = Nothing,
+                          Optional Nome As String = Nothing,
+                          Optional Filial As Integer? = Nothing)
 
         ' Other names some screens give the record's name and the branch.
-        Nome_Origem_Log = If(Buscados, Nome_Origem_Log)
-        Ordem_Filial = If(Filial_Ordem, If(_Forcar_Grava_Filial, Ordem_Filial))
+        Nome_Origem_Log = If(Buscados, If(Nome, Nome_Origem_Log))
+        Ordem_Filial = If(Filial_Ordem, If(_Forcar_Grava_Filial, If(Filial, Ordem_Filial)))
 
         Dim Entrada As New Log_Geral With {
             .Data_Hora = Date.Now,

@@ -36,4 +36,14 @@ Public Class Departamentos
         End Set
     End Property
 
+    Private _Inativo As Boolean
+    Public Property Inativo As Boolean
+        Get
+            Return _Inativo
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Inativo, value)
+        End Set
+    End Property
+
 End Class

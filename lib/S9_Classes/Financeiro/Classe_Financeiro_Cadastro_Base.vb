@@ -35,12 +35,12 @@ Public MustInherit Class Classe_Financeiro_Cadastro_Base(Of T As {Class, New})
     End Function
 
     ''' <summary>
-    ''' Reads into Linha the row whose code is Valor (whose Ordem, with Usar_Ordem). False when there is none.
+    ''' Reads into Linha the row whose code is Valor_Localizar (whose Ordem, with Usar_Ordem). False when there is none.
     ''' </summary>
-    Public Overloads Function Acha1(Valor As Object, Usar_Ordem As Boolean) As Boolean
-        If Valor Is Nothing OrElse CStr(Valor).Trim() = "" Then Return False
-        If Usar_Ordem AndAlso Not IsNumeric(Valor) Then Return False
-        Return Acha1(Igual(If(Usar_Ordem, "Ordem", "Codigo"), Valor), Nothing, True)
+    Public Overloads Function Acha1(Valor_Localizar As Object, Usar_Ordem As Boolean) As Boolean
+        If Valor_Localizar Is Nothing OrElse CStr(Valor_Localizar).Trim() = "" Then Return False
+        If Usar_Ordem AndAlso Not IsNumeric(Valor_Localizar) Then Return False
+        Return Acha1(Igual(If(Usar_Ordem, "Ordem", "Codigo"), Valor_Localizar), Nothing, True)
     End Function
 
     ''' <summary>As Acha1(Valor, Usar_Ordem); Volta_Primeira_Aba is the screen's concern.</summary>
