@@ -1,3 +1,4 @@
+Imports System.ComponentModel.DataAnnotations.Schema
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
@@ -573,6 +574,39 @@ Public Class Operacoes
         End Get
         Set(value As Boolean)
             SetProperty(_Inativo, value)
+        End Set
+    End Property
+
+    Private _Nome_Nota As String
+    ''' <summary>The name of the operation printed on the invoice.</summary>
+    Public Property Nome_Nota As String
+        Get
+            Return _Nome_Nota
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Nota, value)
+        End Set
+    End Property
+
+    Private _E_Fornecedor_Prod_Serv As String
+    ''' <summary>On an entry, how the supplier is written on the products (empty: overwrite the last one).</summary>
+    Public Property E_Fornecedor_Prod_Serv As String
+        Get
+            Return _E_Fornecedor_Prod_Serv
+        End Get
+        Set(value As String)
+            SetProperty(_E_Fornecedor_Prod_Serv, value)
+        End Set
+    End Property
+
+    ''' <summary>Entrada_Saida ("E" or "S") read as the operation type.</summary>
+    <NotMapped>
+    Public Property Tipo_Operacao As S9_Ambiente.Enumerador.Tipos_Operacao
+        Get
+            Return If(Entrada_Saida = "E", S9_Ambiente.Enumerador.Tipos_Operacao.Entrada, S9_Ambiente.Enumerador.Tipos_Operacao.Saida)
+        End Get
+        Set(value As S9_Ambiente.Enumerador.Tipos_Operacao)
+            Entrada_Saida = If(value = S9_Ambiente.Enumerador.Tipos_Operacao.Entrada, "E", "S")
         End Set
     End Property
 
