@@ -51,6 +51,8 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Cadastros, "Inativar Clientes", "Inativar_Clientes", Function() New Tela_Rotina_Inativar_Cliente)
         Entrada(Menu_Principal.Cadastros, "Plano de Contas Nível 1", "Plano_Contas1", Function() New Tela_Plano_Contas_Nivel1_Basico)
         Entrada(Menu_Principal.Cadastros, "Centro de Custos - Busca", "Centro_Custo", Function() New Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Centro_Custo, S9_Classe_Dados.Centro_Custo, S9_Classes.Classe_Centro_Custo, CostCenterScreen)("Centro de Custos - Busca", {"Busca_Simples_Centro_Custos", "Busca_Completa_Centro_Custos"}, "", "Estilo_Borda_Externa_Financeiro", "Nome", Nothing, Nothing, Nothing, False, False, Nothing, "", "Últimos Acessados", Nothing, True, Nothing, False, Ambiente.Versao_Shop.Normal))
+        Entrada(Menu_Principal.Cadastros, "Operações de Entrada - Busca", "Operacoes_Entrada", Function() Busca_Operacoes("Operações de Entrada - Busca", S9_Ambiente.Enumerador.Tipos_Operacao.Entrada, New Tela_Operacoes_Entrada_Busca_Filtro))
+        Entrada(Menu_Principal.Cadastros, "Operações de Saída - Busca", "Operacoes_Saida", Function() Busca_Operacoes("Operações de Saída - Busca", S9_Ambiente.Enumerador.Tipos_Operacao.Saida, New Tela_Operacoes_Saida_Busca_Filtro))
         Entrada(SubMenu_Cad_ProdServ, "Alterar Dados", "Alterar_Dados", Function() New Tela_ProdServ_Alteracoes)
 
         Dim Item_Informacoes As New JaltaRioMenu_Principal_Item With {.Header = "Informações"}
@@ -89,6 +91,13 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Demonstrativo de Resultados", "Relatorio_Demonstrativo_Resultado", Function() New Tela_Rel_Demonstrativo_Resultado)
         Entrada(SubMenu_Relatorios, "Saldos de Crédito", "Relatorio_Saldos_Credito", Function() New Tela_Rel_Saldos_Credito("Saldos de Crédito", S9_Ambiente.Enumerador.Financeiro.Tela_De_Origem.Clientes))
     End Sub
+
+    ''' <summary>The operations search of one direction with its filter, as the screens that search operations build it.</summary>
+    Private Shared Function Busca_Operacoes(Titulo As String, Operacao As S9_Ambiente.Enumerador.Tipos_Operacao, Filtro As UserControl) As JaltaRioTela_Acoplavel
+        Dim Tela = New Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Operacoes, S9_Classe_Dados.Operacoes, S9_Classes.Classe_Operacoes, Tela_Operacoes)(Titulo, {"Busca_Simples"}, "Estilo_Expander_Busca_Movimento", "Estilo_Borda_Externa_Movimento", "Nome", Filtro, Nothing, Nothing, False, False, Nothing, "", "Últimos Acessados", Nothing, True, Nothing, False, Ambiente.Versao_Shop.Shop9)
+        Tela.Controlador.Atualiza_Permissoes_Configuracoes(Operacao)
+        Return Tela
+    End Function
 
     Private Shared Function Controlador_Geral() As S9_Classes.Classe_Geral
         Dim Controlador As New S9_Classes.Classe_Geral
