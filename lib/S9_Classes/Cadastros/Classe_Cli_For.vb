@@ -228,7 +228,7 @@ Public Class Classe_Cli_For
         Dim Tipos = Filtro.Tipos_Selecionados()
         Consulta = Consulta.Where(Function(C) Tipos.Contains(C.Tipo))
 
-        If Not Filtro.Todos_Ativo_Inativo AndAlso Filtro.Ativo <> Filtro.Inativo Then
+        If Filtro.Filtra_Ativo_Inativo Then
             If Filtro.Ativo Then
                 Consulta = Consulta.Where(Function(C) C.Status <> 0)
             Else

@@ -7,7 +7,7 @@ Imports S9_Classe_Dados
 ''' whether the text matches only the start of the name.
 ''' </summary>
 Public Class Classe_Configuracoes_Filtros_Cli_For
-    Inherits Classe_Configuracoes_Filtros
+    Inherits Classe_Configuracoes_Filtros_Ativo_Inativo
 
     ''' <summary>True once a screen has set the filters it needs (they are set only once).</summary>
     Public Property Configurado As Boolean
@@ -79,28 +79,6 @@ Public Class Classe_Configuracoes_Filtros_Cli_For
         End Set
     End Property
 
-    ''' <summary>
-    ''' Active rows (Ativo) and/or inactive rows (Inativo); with both, neither or Todos_Ativo_Inativo
-    ''' the search reads every row.
-    ''' </summary>
-    Public Property Ativo As Boolean
-        Get
-            Return Valor_Campo_Tipado("Ativo", True)
-        End Get
-        Set(value As Boolean)
-            Valor_Campo("Ativo") = value
-        End Set
-    End Property
-
-    Public Property Inativo As Boolean
-        Get
-            Return Valor_Campo_Tipado("Inativo", False)
-        End Get
-        Set(value As Boolean)
-            Valor_Campo("Inativo") = value
-        End Set
-    End Property
-
     ''' <summary>Only the rows of the branch the user is working at.</summary>
     Public Property Somente_Filial_Atual As Boolean
         Get
@@ -108,15 +86,6 @@ Public Class Classe_Configuracoes_Filtros_Cli_For
         End Get
         Set(value As Boolean)
             Valor_Campo("Somente_Filial_Atual") = value
-        End Set
-    End Property
-
-    Public Property Todos_Ativo_Inativo As Boolean
-        Get
-            Return Valor_Campo_Tipado("Todos_Ativo_Inativo", False)
-        End Get
-        Set(value As Boolean)
-            Valor_Campo("Todos_Ativo_Inativo") = value
         End Set
     End Property
 

@@ -7,7 +7,7 @@ Imports S9_Utilitarios_Dados
 ''' per page, and employees left out of the search (Ordens_Desconsiderar).
 ''' </summary>
 Public Class Classe_Configuracoes_Filtros_Funcionarios
-    Inherits Classe_Configuracoes_Filtros
+    Inherits Classe_Configuracoes_Filtros_Ativo_Inativo
 
     Public Const Nome_Tela_Padrao As String = "Busca_Funcionarios"
 
@@ -66,37 +66,6 @@ Public Class Classe_Configuracoes_Filtros_Funcionarios
         End Get
         Set(value As Boolean)
             Valor_Campo("Todos_Vendedor_Tecnico") = value
-        End Set
-    End Property
-
-    ''' <summary>
-    ''' Active rows (Ativo) and/or inactive rows (Inativo); with both, neither or Todos_Ativo_Inativo
-    ''' the search reads every row.
-    ''' </summary>
-    Public Property Ativo As Boolean
-        Get
-            Return Valor_Campo_Tipado("Ativo", True)
-        End Get
-        Set(value As Boolean)
-            Valor_Campo("Ativo") = value
-        End Set
-    End Property
-
-    Public Property Inativo As Boolean
-        Get
-            Return Valor_Campo_Tipado("Inativo", False)
-        End Get
-        Set(value As Boolean)
-            Valor_Campo("Inativo") = value
-        End Set
-    End Property
-
-    Public Property Todos_Ativo_Inativo As Boolean
-        Get
-            Return Valor_Campo_Tipado("Todos_Ativo_Inativo", False)
-        End Get
-        Set(value As Boolean)
-            Valor_Campo("Todos_Ativo_Inativo") = value
         End Set
     End Property
 

@@ -7,7 +7,7 @@ Imports S9_Classe_Dados
 ''' name. Gravar_Lista keeps them for the user; Limpa_Propriedades goes back to the defaults.
 ''' </summary>
 Public Class Classe_Configuracoes_Filtros_Operacoes
-    Inherits Classe_Configuracoes_Filtros
+    Inherits Classe_Configuracoes_Filtros_Ativo_Inativo
 
     Public Sub New(Operacao As Enumerador.Tipos_Operacao)
         MyBase.New(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID, Ambiente.Filial_Atual.Instancia.Ordem, Ambiente.Usuario_Atual.Instancia.Ordem,
@@ -58,37 +58,6 @@ Public Class Classe_Configuracoes_Filtros_Operacoes
         End Set
     End Property
 
-    ''' <summary>
-    ''' Active operations (Ativo) and/or inactive ones (Inativo); with both, neither or Todos_Ativo_Inativo
-    ''' the search reads every operation.
-    ''' </summary>
-    Public Property Ativo As Boolean
-        Get
-            Return Valor_Campo_Tipado("Ativo", True)
-        End Get
-        Set(value As Boolean)
-            Valor_Campo("Ativo") = value
-        End Set
-    End Property
-
-    Public Property Inativo As Boolean
-        Get
-            Return Valor_Campo_Tipado("Inativo", False)
-        End Get
-        Set(value As Boolean)
-            Valor_Campo("Inativo") = value
-        End Set
-    End Property
-
-    Public Property Todos_Ativo_Inativo As Boolean
-        Get
-            Return Valor_Campo_Tipado("Todos_Ativo_Inativo", False)
-        End Get
-        Set(value As Boolean)
-            Valor_Campo("Todos_Ativo_Inativo") = value
-        End Set
-    End Property
-
     ''' <summary>Back to the default filters: every type, the screen's page size.</summary>
     Public Sub Limpa_Propriedades()
         Tipos = ""
@@ -102,7 +71,7 @@ Public Class Classe_Configuracoes_Filtros_Operacoes
 
     ''' <summary>The operations of Consulta that hold Texto (name or code), active or inactive as chosen, of the types chosen.</summary>
     Public Function Filtrar(Consulta As IQueryable(Of Operacoes), Texto As String) As IQueryable(Of Operacoes)
-        If Not Todos_Ativo_Inativo AndAlso Ativo <> Inativo Then
+        If Filtra_Ativo_Inativo Then
             Dim Inativas = Inativo
             Consulta = Consulta.Where(Function(O) O.Inativo = Inativas)
         End If

@@ -86,7 +86,7 @@ Public Class Classe_Funcionarios
             End If
         End If
 
-        If Not Filtro.Todos_Ativo_Inativo AndAlso Filtro.Ativo <> Filtro.Inativo Then
+        If Filtro.Filtra_Ativo_Inativo Then
             Dim Inativos = Filtro.Inativo
             Consulta = Consulta.Where(Function(F) F.Inativo = Inativos)
         End If
