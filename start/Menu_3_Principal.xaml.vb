@@ -16,6 +16,7 @@ Public Class Menu_3_Principal
     Public ReadOnly Property SubMenu_Cad_ProdServ As New JaltaRioMenu_Principal_Item With {.Name = "SubMenu_Cad_ProdServ", .Header = "Produtos e Serviços"}
     Public ReadOnly Property SubMenu_Cad_Relatorios_CliFor_Cred_Cli As New JaltaRioMenu_Principal_Item With {.Name = "SubMenu_Cad_Relatorios_CliFor_Cred_Cli", .Header = "Créditos de Clientes"}
     Public ReadOnly Property SubMenu_Relatorios As New JaltaRioMenu_Principal_Item With {.Name = "SubMenu_Relatorios", .Header = "Relatórios"}
+    Public ReadOnly Property SubMenu_Fiscal_SAT As New JaltaRioMenu_Principal_Item With {.Name = "SubMenu_Fiscal_SAT", .Header = "SAT"}
 
     Private Sub Menu_3_Principal_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         Menu_Principal.Conteudo_Inicial = New Menu_UC_Boas_Vindas
@@ -90,6 +91,12 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Comparativo de Vendas entre Filiais", "Relatorio_Comparativo_Vendas", Function() New Tela_Rel_Comparativo_Vendas)
         Entrada(SubMenu_Relatorios, "Demonstrativo de Resultados", "Relatorio_Demonstrativo_Resultado", Function() New Tela_Rel_Demonstrativo_Resultado)
         Entrada(SubMenu_Relatorios, "Saldos de Crédito", "Relatorio_Saldos_Credito", Function() New Tela_Rel_Saldos_Credito("Saldos de Crédito", S9_Ambiente.Enumerador.Financeiro.Tela_De_Origem.Clientes))
+        Entrada(SubMenu_Relatorios, "Log do SAT", "Relatorio_SAT_Log", Function() New Tela_Relatorio_SAT_Log)
+        Menu_Principal.Movimento.Items.Add(SubMenu_Fiscal_SAT)
+        Entrada(SubMenu_Fiscal_SAT, "Extrair Log", "SAT_Log", Function() New Tela_SAT_Log)
+        Entrada(SubMenu_Fiscal_SAT, "Teste Fim a Fim", "SAT_Teste_Fim_Fim", Function() New Tela_SAT_Teste_Fim_Fim)
+        Entrada(SubMenu_Fiscal_SAT, "Configuração de Rede", "SAT_Configuracao_Rede", Function() New Tela_SAT_Configuracao_Rede)
+        Entrada(SubMenu_Fiscal_SAT, "Trocar Código de Ativação", "SAT_Trocar_Codigo_Ativacao", Function() New Tela_SAT_Trocar_Codigo_Ativacao)
     End Sub
 
     ''' <summary>The operations search of one direction with its filter, as the screens that search operations build it.</summary>

@@ -53,4 +53,19 @@ Public Class Dispositivo_SAT
         Throw New InvalidOperationException(SEM_SAT)
     End Function
 
+    ''' <summary>Asks the device for its log (the answer carries it in Base64).</summary>
+    Public Function Extrair_Logs(Codigo_Ativacao As String) As String
+        Throw New InvalidOperationException(SEM_SAT)
+    End Function
+
+    ''' <summary>Sends a test CF-e (XML) through the device to the tax authority and back; returns the device's answer.</summary>
+    Public Function Teste_Fim_A_Fim(Codigo_Ativacao As String, XML_CFe As String) As String
+        Throw New InvalidOperationException(SEM_SAT)
+    End Function
+
+    ''' <summary>Sends the network settings (XML) to the device; returns the device's answer.</summary>
+    Public Function Configurar_Interface_De_Rede(Codigo_Ativacao As String, XML_Configuracao As String) As String
+        Throw New InvalidOperationException(SEM_SAT)
+    End Function
+
 End Class

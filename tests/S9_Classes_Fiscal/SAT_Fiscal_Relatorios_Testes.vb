@@ -1,0 +1,45 @@
+Imports S9_Classes
+Imports S9_Excecao.Excecoes.Validacao
+Imports Xunit
+
+Public Class SAT_Fiscal_Relatorios_Testes
+
+    <Fact>
+    Public Sub Rede_Do_SAT_Exige_Os_Campos_Do_Tipo_Escolhido_E_Vai_Como_Config()
+        Dim Rede As New Classe_Sat_Interface_Rede.Configuracao_Rede
+        Classe_Sat_Interface_Rede.Validar(Rede)
+        Rede.tipoLan = "IPFIX"
+        Assert.Equal("IP SAT", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Classe_Sat_Interface_Rede.Validar(Rede)).Nome_Campo)
+        Rede = New Classe_Sat_Interface_Rede.Configuracao_Rede With {.tipoInter = "WIFI", .SSID = "LOJA", .seg = "WPA-PERSONAL"}
+        Assert.Equal("Senha Wi-Fi", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Classe_Sat_Interface_Rede.Validar(Rede)).Nome_Campo)
+        Rede = New Classe_Sat_Interface_Rede.Configuracao_Rede With {.proxy = "1", .proxy_ip = "10.0.0.1", .proxy_porta = "3128"}
+        Assert.Equal("Usuário Proxy", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Classe_Sat_Interface_Rede.Validar(Rede)).Nome_Campo)
+
+        Dim XML = XElement.Parse(Classe_Sat_Interface_Rede.Gerar_XML(Rede))
+        Assert.Equal("config", XML.Name.LocalName)
+        Assert.Equal("ETHE", XML.Element("tipoInter").Value)
+        Assert.Equal("3128", XML.Element("proxy_porta").Value)
+    End Sub
+
+    <Fact>
+    Public Sub Log_Do_SAT_Vem_Em_Base64_Linha_A_Linha()
+        Dim Log As New Classe_SAT_Extrair_Logs
+        Dim Texto = Convert.ToBase64String(Text.Encoding.UTF8.GetBytes("20260101 ligado" & vbCrLf & "20260101 venda" & vbLf))
+        Log.Ler_Resposta("123|15000|Transferência completa|||" & Texto)
+        Assert.Equal({"20260101 ligado", "20260101 venda"}, Log.Linhas_Log)
+        Log.Ler_Resposta("124|15001|Transferência em andamento|||")
+        Assert.Equal("15001", Log.Codigo_Mensagem_Retorno)
+        Assert.Empty(Log.Linhas_Log)
+    End Sub
+
+    <Fact>
+    Public Sub Exportacao_De_CFe_Pela_Faixa_De_Numeros()
+        Assert.True(Classe_SAT_Exportar_XML.Na_Faixa("000150", 100, 200))
+        Assert.False(Classe_SAT_Exportar_XML.Na_Faixa("99", 100, 200))
+        Assert.True(Classe_SAT_Exportar_XML.Na_Faixa("5000", 100, 0))
+        Dim Exportar As New Classe_SAT_Exportar_XML With {.Caminho = "x", .Nota_Inicial = 10, .Nota_Final = 5}
+        Exportar.Detalhe_Filial.Valor_Salvar = 1
+        Assert.Equal("Nota Inicial", Assert.Throws(Of Campo_Incorreto)(Sub() Exportar.Validar()).Nome_Campo)
+    End Sub
+
+End Class
