@@ -121,6 +121,105 @@ Public Class Classe_Configuracoes_Tela_Saida
         End Get
     End Property
 
+    Private ReadOnly _Detalhes As New Dictionary(Of String, Detalhes_Sub_Tabela)
+
+    ''' <summary>
+    ''' The code field of a row of another table kept in the setting Campo (the row's key): made once,
+    ''' showing the stored row, and writing the chosen row's key back to the setting.
+    ''' </summary>
+    Private Function Detalhe_Campo(Of T As Class)(Campo As String) As Detalhes_Sub_Tabela(Of T)
+        If Not _Detalhes.ContainsKey(Campo) Then
+            Dim Detalhe = New Detalhes_Sub_Tabela(Of T)(S9DbContext.Conexao, "Codigo", "Nome", "Ordem")
+            Dim Valor = Ler(0, Campo)
+            If Valor <> 0 Then Detalhe.Valor_Salvar = Valor
+            AddHandler Detalhe.Valor_SalvarChanged, Sub() Gravar_Campo(CInt(If(Detalhe.Valor_Salvar, 0)), Campo)
+            _Detalhes(Campo) = Detalhe
+        End If
+        Return DirectCast(_Detalhes(Campo), Detalhes_Sub_Tabela(Of T))
+    End Function
+
+    ''' <summary>The cash register the screen starts with (ORDEM_CAIXA_PADRAO).</summary>
+    Public ReadOnly Property Detalhe_Caixa As Detalhes_Sub_Tabela(Of Caixas)
+        Get
+            Return Detalhe_Campo(Of Caixas)("ORDEM_CAIXA_PADRAO")
+        End Get
+    End Property
+
+    ''' <summary>The customer/supplier the screen starts with (ORDEM_CLI_FOR_PADRAO).</summary>
+    Public ReadOnly Property Detalhe_Cli_For As Detalhes_Sub_Tabela(Of Cli_For)
+        Get
+            Return Detalhe_Campo(Of Cli_For)("ORDEM_CLI_FOR_PADRAO")
+        End Get
+    End Property
+
+    ''' <summary>The operation the screen starts with (ORDEM_OPERACAO_PADRAO).</summary>
+    Public ReadOnly Property Detalhe_Operacao As Detalhes_Sub_Tabela(Of Operacoes)
+        Get
+            Return Detalhe_Campo(Of Operacoes)("ORDEM_OPERACAO_PADRAO")
+        End Get
+    End Property
+
+    ''' <summary>The first salesperson the screen starts with (ORDEM_VENDEDOR1_PADRAO).</summary>
+    Public ReadOnly Property Detalhe_Vendedor1 As Detalhes_Sub_Tabela(Of Funcionarios)
+        Get
+            Return Detalhe_Campo(Of Funcionarios)("ORDEM_VENDEDOR1_PADRAO")
+        End Get
+    End Property
+
+    ''' <summary>The second salesperson the screen starts with (ORDEM_VENDEDOR2_PADRAO).</summary>
+    Public ReadOnly Property Detalhe_Vendedor2 As Detalhes_Sub_Tabela(Of Funcionarios)
+        Get
+            Return Detalhe_Campo(Of Funcionarios)("ORDEM_VENDEDOR2_PADRAO")
+        End Get
+    End Property
+
+    ''' <summary>The bank account the payments go to by default (ORDEM_CONTAS_BANCARIAS_PADRAO).</summary>
+    Public ReadOnly Property Detalhe_Contas_Bancarias As Detalhes_Sub_Tabela(Of Contas_Bancarias)
+        Get
+            Return Detalhe_Campo(Of Contas_Bancarias)("ORDEM_CONTAS_BANCARIAS_PADRAO")
+        End Get
+    End Property
+
+    ''' <summary>The entry operation the simple exchange's returned items come in with (OPERACAO_ENTRADA_TROCA_SIMPLIFICADA).</summary>
+    Public ReadOnly Property Detalhe_Operacao_Entrada_Troca_Simplificada As Detalhes_Sub_Tabela(Of Operacoes)
+        Get
+            Return Detalhe_Campo(Of Operacoes)("OPERACAO_ENTRADA_TROCA_SIMPLIFICADA")
+        End Get
+    End Property
+
+    ''' <summary>The account of the plan the change given back is posted to (PLANO_CONTAS_TROCO).</summary>
+    Public ReadOnly Property Detalhe_Plano_Conta_Troco As Detalhes_Sub_Tabela(Of Plano_Contas3)
+        Get
+            Return Detalhe_Campo(Of Plano_Contas3)("PLANO_CONTAS_TROCO")
+        End Get
+    End Property
+
+    ''' <summary>The account of the plan the movement's accounts go to by default (PLANO_DE_CONTAS_PADRAO).</summary>
+    Public ReadOnly Property Detalhe_Plano_Contas3 As Detalhes_Sub_Tabela(Of Plano_Contas3)
+        Get
+            Return Detalhe_Campo(Of Plano_Contas3)("PLANO_DE_CONTAS_PADRAO")
+        End Get
+    End Property
+
+    ''' <summary>The account of the plan the freight's accounts go to by default (PLANO_DE_CONTAS_FRETE_PADRAO).</summary>
+    Public ReadOnly Property Detalhe_Plano_Contas3_Frete As Detalhes_Sub_Tabela(Of Plano_Contas3)
+        Get
+            Return Detalhe_Campo(Of Plano_Contas3)("PLANO_DE_CONTAS_FRETE_PADRAO")
+        End Get
+    End Property
+
+    ''' <summary>The text a promissory note carries when none was written (the B_Padrao button puts it back).</summary>
+    Public ReadOnly Property TEXTO_PADRAO_PROMISSORIA As String
+        Get
+            Return "NOTA PROMISSÓRIA" & ControlChars.Cr &
+                   "Pagarei por esta única via de NOTA PROMISSÓRIA a quantia e no vencimento acima," & ControlChars.Cr &
+                   "em moeda corrente deste país, ao credor ou à sua ordem." & ControlChars.Cr &
+                   ControlChars.Cr &
+                   "Emitente: ____________________________________________" & ControlChars.Cr &
+                   "Assinatura: __________________________________________"
+        End Get
+    End Property
+
     Public Property ABRIR_GAVETA_AUTOMATICAMENTE As Boolean
         Get
             Return Ler(False)
