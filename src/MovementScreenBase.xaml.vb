@@ -32,8 +32,8 @@ Partial Public MustInherit Class MovementScreenBase
                 If Ambiente.Caixa_Atual.Ordem Then
                     Using Contexto = S9_Classe_Dados.S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
                         Dim Linha = (From F In Contexto.Set(Of S9_Classe_Dados.Funcionarios_Caixas_Padrao)()
-                                     Where F.Ordem_Funcionario = Ambiente.Usuario_Atual.Instancia.Ordem AndAlso
-                                                    F.Ordem_Filial = Ambiente.Filial_Atual.Instancia.Ordem AndAlso
+                                     Where F.Ordem_Funcionario = CType(Ambiente.Usuario_Atual.Instancia, S9_Classe_Dados.Funcionarios).Ordem AndAlso
+                                                    F.Ordem_Filial = CType(Ambiente.Filial_Atual.Instancia, S9_Classe_Dados.Filiais).Ordem AndAlso
                                                     F.Ordem_Caixa = Ambiente.Caixa_Atual.Ordem
                                      Select New With {.Permite_Alterar = F.Permite_Alterar}).FirstOrDefault
                         ' A missing row means no restriction was set, so changing is allowed.

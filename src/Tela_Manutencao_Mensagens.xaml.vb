@@ -103,7 +103,7 @@ Partial Public Class Tela_Manutencao_Mensagens
         Dim Contexto As S9_Classe_Dados.S9DbContext = S9_Classe_Dados.S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
         Dim Funcionario =
             (From Func In Contexto.Set(Of S9_Classe_Dados.Funcionarios)()
-             Where Func.Ordem = Ambiente.Usuario_Atual.Instancia.Ordem
+             Where Func.Ordem = CType(Ambiente.Usuario_Atual.Instancia, S9_Classe_Dados.Funcionarios).Ordem
              Select New With {Func.Superusuario}).FirstOrDefault
 
         If Funcionario.Superusuario Then

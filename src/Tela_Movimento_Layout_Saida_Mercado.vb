@@ -357,8 +357,8 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
                     ' callers should not read it in a loop or from a binding that refreshes often.
                     Using Dados = S9_Classe_Dados.S9DbContext.Conectar(S9_Ambiente.Ambiente.Banco_Dados.Conexao_Shop9, S9_Ambiente.Ambiente.Banco_Dados.Caminho_ArqID)
                         Dim Consulta = From F In Dados.Set(Of S9_Classe_Dados.Funcionarios_Caixas_Padrao)()
-                                       Where (F.Ordem_Funcionario = S9_Ambiente.Ambiente.Usuario_Atual.Instancia.Ordem _
-                                            AndAlso F.Ordem_Filial = S9_Ambiente.Ambiente.Filial_Atual.Instancia.Ordem _
+                                       Where (F.Ordem_Funcionario = CType(S9_Ambiente.Ambiente.Usuario_Atual.Instancia, S9_Classe_Dados.Funcionarios).Ordem _
+                                            AndAlso F.Ordem_Filial = CType(S9_Ambiente.Ambiente.Filial_Atual.Instancia, S9_Classe_Dados.Filiais).Ordem _
                                             AndAlso F.Ordem_Caixa = S9_Ambiente.Ambiente.Caixa_Atual.Ordem)
                                        Select Permite_Alterar = F.Permite_Alterar
 

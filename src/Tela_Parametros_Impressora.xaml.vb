@@ -24,7 +24,7 @@ Public Class Tela_Parametros_Impressora
                                                                             "Ordem",
                                                                             99999,
                                                                             Function(C) C.Codigo > 0 And
-                                                                                        C.Ordem_Filial = Ambiente.Filial_Atual.Instancia.Ordem And
+                                                                                        C.Ordem_Filial = CType(Ambiente.Filial_Atual.Instancia, S9_Classe_Dados.Filiais).Ordem And
                                                                                         -CInt(C.Inativo) = 0,
                                                                             "",
                                                                             Nothing)

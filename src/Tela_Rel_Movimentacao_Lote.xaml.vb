@@ -277,7 +277,7 @@ Public Class Tela_Rel_Movimentacao_Lote
                 Nothing,
                 "",
                 Nothing,
-                Function(F) F.Ordem_Prod_Serv = SelectedOrder And F.Ordem_Filial = Filial_Atual.Instancia.Ordem,
+                Function(F) F.Ordem_Prod_Serv = SelectedOrder And F.Ordem_Filial = CType(Filial_Atual.Instancia, S9_Classe_Dados.Filiais).Ordem,
                 {"Lote", "Data_Fabricacao", "Data_Validade", "Ordem", "Quantidade"},
                 "Lote",
                 Nothing,

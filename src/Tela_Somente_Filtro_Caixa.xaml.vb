@@ -63,7 +63,7 @@ Public Class Tela_Somente_Filtro_Caixa
     Private WithEvents _Detalhe_Caixa As New S9_Utilitarios_Dados.Detalhes_Sub_Tabela(Of Caixas)(
                                                                             Ambiente.Banco_Dados.Conexao_Shop9,
                                                                             "Codigo", "Nome", "Ordem", 99999,
-                                                                            Function(C) C.Codigo > 0 AndAlso C.Ordem_Filial = Ambiente.Filial_Atual.Instancia.Ordem)
+                                                                            Function(C) C.Codigo > 0 AndAlso C.Ordem_Filial = CType(Ambiente.Filial_Atual.Instancia, S9_Classe_Dados.Filiais).Ordem)
 #Region "Propriedade"
     ''' <summary>
     ''' Only registers with Codigo above zero in the current branch are offered, and the branch is

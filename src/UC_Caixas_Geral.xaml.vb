@@ -128,7 +128,7 @@ Public Class UC_Caixas_Geral
     Private Sub Busca_Caixa_Clicou_Lupa(sender As Object, e As Clicou_LupaEventArgs) Handles Busca_Caixa.Clicou_Lupa
         ' The search lists only boxes of the current branch with Ordem and Codigo above 0, and
         ' never the box being edited.
-        Tela_Pai.Controlador.Detalhe_Caixa_Fechamento.Selecionar(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Caixas - Busca", Busca_Caixa_Nome, , Busca_Caixa.Text, , Function(C) C.Codigo <> Controlador.Linha.Codigo And C.Ordem_Filial = Filial_Atual.Instancia.Ordem And C.Ordem > 0 And C.Codigo > 0)
+        Tela_Pai.Controlador.Detalhe_Caixa_Fechamento.Selecionar(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Caixas - Busca", Busca_Caixa_Nome, , Busca_Caixa.Text, , Function(C) C.Codigo <> Controlador.Linha.Codigo And C.Ordem_Filial = CType(Filial_Atual.Instancia, S9_Classe_Dados.Filiais).Ordem And C.Ordem > 0 And C.Codigo > 0)
 
     End Sub
 

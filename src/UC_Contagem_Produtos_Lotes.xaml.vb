@@ -272,7 +272,7 @@ Public Class UC_Contagem_Produtos_Lotes
         _Tela_Pesquisa = New Tela_Busca_Basicos(Of View_Prod_Serv_Lotes, View_Prod_Serv_Lotes)(
            Me.Tela_Raiz, Me.Tela_em_Si, "Lotes - Busca", B_Adicionar, Nothing, Numero_Lote.Text,
            Function(L) L.Quantidade > 0,
-            Function(L) L.Ordem_Prod_Serv = Contagem_Item.Ordem_Prod_Serv And L.Ordem_Filial = Ambiente.Filial_Atual.Instancia.Ordem,
+            Function(L) L.Ordem_Prod_Serv = Contagem_Item.Ordem_Prod_Serv And L.Ordem_Filial = CType(Ambiente.Filial_Atual.Instancia, S9_Classe_Dados.Filiais).Ordem,
            {"Lote", "Data_Fabricacao", "Data_Validade", "Ordem", "Quantidade"}, "Lote", , , New Thickness(5), ,
            False, False, {Coluna_Lote, Coluna_Fabricacao, Coluna_Validade, Coluna_Quantidade}, , , , , , , , _UC_Filtro_Busca)
     End Sub

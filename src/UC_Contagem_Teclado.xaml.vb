@@ -252,7 +252,7 @@ Public Class UC_Contagem_Teclado
                                                                                                      Nothing, _
                                                                                                      Lote.Text, _
                                                                                                      Nothing, _
-                                                                                                     Function(F As View_Prod_Serv_Lotes) F.Ordem_Prod_Serv = ProdutoAtual.Ordem And F.Ordem_Filial = Ambiente.Filial_Atual.Instancia.Ordem, _
+                                                                                                     Function(F As View_Prod_Serv_Lotes) F.Ordem_Prod_Serv = ProdutoAtual.Ordem And F.Ordem_Filial = CType(Ambiente.Filial_Atual.Instancia, S9_Classe_Dados.Filiais).Ordem, _
                                                                                                      {"Lote", "Data_Fabricacao", _
                                                                                                          "Data_Validade", "Ordem", _
                                                                                                          "Quantidade"}, _

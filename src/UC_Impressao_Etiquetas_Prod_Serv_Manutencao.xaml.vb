@@ -346,7 +346,7 @@ Partial Class EmployeeSearchScreen
                     "Lotes - Busca",
                     Busca_Codigo_Prod_Serv:=B_Atualizar,
                     Texto_Busca:=Informa_Lote.Text,
-                    Filtro_Inicial:=Function(F) F.Ordem_Prod_Serv = _Ordem_Prod_Serv And F.Ordem_Filial = S9_Ambiente.Ambiente.Filial_Atual.Instancia.Ordem,
+                    Filtro_Inicial:=Function(F) F.Ordem_Prod_Serv = _Ordem_Prod_Serv And F.Ordem_Filial = CType(S9_Ambiente.Ambiente.Filial_Atual.Instancia, S9_Classe_Dados.Filiais).Ordem,
                     Detalhe_da_Busca:=NameOf(S9_Classe_Dados.Prod_Serv_Lote.Lote),
                     Valor_Padrao_Filtros:={NameOf(S9_Classe_Dados.Prod_Serv_Lote.Lote),
                                   NameOf(S9_Classe_Dados.Prod_Serv_Lote.Data_Fabricacao),

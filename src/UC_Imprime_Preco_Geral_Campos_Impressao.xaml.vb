@@ -113,7 +113,7 @@ Public Class UC_Imprime_Preco_Geral_Campos_Impressao
                                                                       Me.B_Adicionar_Tabela,
                                                                       Nothing, "",
                                                                       Nothing,
-                                                                      Function(F) Not F.Inativo AndAlso F.Ordem_Funcionario = S9_Ambiente.Ambiente.Usuario_Atual.Instancia.Ordem AndAlso F.Ordem > 0 AndAlso F.Remarcar_Preco,
+                                                                      Function(F) Not F.Inativo AndAlso F.Ordem_Funcionario = CType(S9_Ambiente.Ambiente.Usuario_Atual.Instancia, S9_Classe_Dados.Funcionarios).Ordem AndAlso F.Ordem > 0 AndAlso F.Remarcar_Preco,
                                                                       {"Nome", "Tipo", "Ordem"},
                                                                       "",
                                                                       {"Nome", "Tipo"},

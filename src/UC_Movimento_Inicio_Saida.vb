@@ -70,7 +70,7 @@ Public Class UC_Movimento_Inicio_Saida
                     And Not Ambiente.Movimento.Operacoes_Internas_Tipos.Contains(Reg.Tipo_Operacao) _
                     And Not Reg.Apagado _
                     And Not Reg.Invalido _
-                    And Item.Ordem_Vendedor <> Ambiente.Usuario_Atual.Instancia.Ordem).Any
+                    And Item.Ordem_Vendedor <> CType(Ambiente.Usuario_Atual.Instancia, S9_Classe_Dados.Funcionarios).Ordem).Any
 
                 If Existe_Outro Then Throw New Exception("O funcionário atual não tem permissão para localizar vendas de outros vendedores.")
             End If

@@ -531,7 +531,7 @@ Partial Public Class UC_Movimento_Layout_Mercado_Inicial
                                                               "Nome", _
                                                               "Ordem", _
                                                               99999, _
-                                                              (Function(C) C.Codigo > 0 And C.Ordem_Filial = Ambiente.Filial_Atual.Instancia.Ordem), _
+                                                              (Function(C) C.Codigo > 0 And C.Ordem_Filial = CType(Ambiente.Filial_Atual.Instancia, S9_Classe_Dados.Filiais).Ordem), _
                                                               "", _
                                                               Nothing)
 

@@ -292,7 +292,7 @@ Partial Public Class UC_Movimento_Prod_Serv_Cabecalho_Entrada
                             Where Promocao.Ordem_Prod_Serv = Ordem_Prod_Serv And
                                    Promocao.Data_Inicial <= Ambiente.Sistema.Instancia.Data_Selecionada_Usuario And
                                    Promocao.Data_Final >= Ambiente.Sistema.Instancia.Data_Selecionada_Usuario And
-                                   Promocao.Ordem_Filial = Ambiente.Filial_Atual.Instancia.Ordem Select New With {.Preco = Promocao.Preco,
+                                   Promocao.Ordem_Filial = CType(Ambiente.Filial_Atual.Instancia, S9_Classe_Dados.Filiais).Ordem Select New With {.Preco = Promocao.Preco,
                                                                                                                     .Nome = Tabela.Nome}
             ' Materialised once so Any and Count below do not query again.
             Dim Promocoes = Promocao_Prod_Servs.ToArray

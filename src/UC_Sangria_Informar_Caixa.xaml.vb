@@ -56,7 +56,7 @@ Public Class UcSangriaInformarCaixa
     Private WithEvents _Detalhe_Caixa As New S9_Utilitarios_Dados.Detalhes_Sub_Tabela(Of Caixas)(
                                                                             Ambiente.Banco_Dados.Conexao_Shop9,
                                                                             "Codigo", "Nome", "Ordem", 99999,
-                                                                            Function(C) C.Codigo > 0 AndAlso C.Ordem_Filial = Ambiente.Filial_Atual.Instancia.Ordem)
+                                                                            Function(C) C.Codigo > 0 AndAlso C.Ordem_Filial = CType(Ambiente.Filial_Atual.Instancia, S9_Classe_Dados.Filiais).Ordem)
 #Region "Propriedade"
     ''' <summary>
     ''' The lookup offers only registers with Codigo above zero in the current branch. The branch is
