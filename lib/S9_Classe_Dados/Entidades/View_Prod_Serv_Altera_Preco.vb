@@ -46,4 +46,34 @@ Public Class View_Prod_Serv_Altera_Preco
         End Set
     End Property
 
+    Private _Ordem_Prod_Serv As Integer
+    Public Property Ordem_Prod_Serv As Integer
+        Get
+            Return _Ordem_Prod_Serv
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Prod_Serv, value)
+        End Set
+    End Property
+
+    Private _Ordem_Tabela_Preco As Integer
+    Public Property Ordem_Tabela_Preco As Integer
+        Get
+            Return _Ordem_Tabela_Preco
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Tabela_Preco, value)
+        End Set
+    End Property
+
+    Private _Nome_Tabela_Preco As String
+    Public Property Nome_Tabela_Preco As String
+        Get
+            Return _Nome_Tabela_Preco
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Tabela_Preco, value)
+        End Set
+    End Property
+
 End Class

@@ -488,4 +488,31 @@ Public Class Classe_ProdServ
     End Sub
 #End Region
 
+#Region "Sub-controladores"
+    Private _Controlador_Precos As Classe_ProdServ_Precos
+
+    ''' <summary>The prices of the current product in each price table (listed by its Pesquisar).</summary>
+    Public ReadOnly Property Controlador_Precos As Classe_ProdServ_Precos
+        Get
+            Dim Ordem = If(Linha Is Nothing, 0, Linha.Ordem)
+            If _Controlador_Precos Is Nothing OrElse _Controlador_Precos.Ordem_Prod_Serv <> Ordem Then _Controlador_Precos = New Classe_ProdServ_Precos(Ordem)
+            Return _Controlador_Precos
+        End Get
+    End Property
+
+    ''' <summary>The batches of the current product (the batches screen); Inicializa_Lote starts it again.</summary>
+    Public ReadOnly Property Controlador_Lotes As Classe_ProdServ_Lotes
+
+    Public Sub Inicializa_Lote()
+        _Controlador_Lotes = New Classe_ProdServ_Lotes(If(Linha Is Nothing, 0, Linha.Ordem))
+    End Sub
+
+    ''' <summary>The serial numbers of the current product (the series screen); Inicializa_Serie starts it again.</summary>
+    Public ReadOnly Property Controlador_Series As Classe_ProdServ_Series
+
+    Public Sub Inicializa_Serie()
+        _Controlador_Series = New Classe_ProdServ_Series(If(Linha Is Nothing, 0, Linha.Ordem))
+    End Sub
+#End Region
+
 End Class
