@@ -26,13 +26,25 @@ Public Class Funcionarios_Conf
         End Set
     End Property
 
-    Private _Corporate As String
-    Public Property Corporate As String
+    Private _Corporate As Boolean
+    ''' <summary>The permission belongs to the Corporate edition (changed only while it is enabled).</summary>
+    Public Property Corporate As Boolean
         Get
             Return _Corporate
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Corporate, value)
+        End Set
+    End Property
+
+    Private _Corporate_Plus As Boolean
+    ''' <summary>The permission belongs to the Corporate Plus edition.</summary>
+    Public Property Corporate_Plus As Boolean
+        Get
+            Return _Corporate_Plus
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Corporate_Plus, value)
         End Set
     End Property
 

@@ -38,4 +38,16 @@ Public Class VIEW_Funcionarios_Caixas_Padrao
         End Set
     End Property
 
+    Private _Associacao_Filial As Object
+    ''' <summary>The branch of the row (its code and name), shown beside the register.</summary>
+    <NotMapped>
+    Public Property Associacao_Filial As Object
+        Get
+            Return _Associacao_Filial
+        End Get
+        Set(value As Object)
+            SetProperty(_Associacao_Filial, value)
+        End Set
+    End Property
+
 End Class

@@ -26,4 +26,15 @@ Public Class View_Funcionarios_Situacoes_OS
         End Set
     End Property
 
+    Private _Nome_Situacao As String = ""
+    ''' <summary>Name of the situation (shown in the list).</summary>
+    Public Property Nome_Situacao As String
+        Get
+            Return _Nome_Situacao
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Situacao, value)
+        End Set
+    End Property
+
 End Class

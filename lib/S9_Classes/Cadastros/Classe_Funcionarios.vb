@@ -248,9 +248,14 @@ Public Class Classe_Funcionarios
         End Get
     End Property
 
-    ''' <summary>Writes the employee, the lists of branches and operations that were read, and the photos changed.</summary>
+    ''' <summary>
+    ''' Writes the employee, the lists of branches and operations that were read, and the photos changed; with
+    ''' Usar_Permissoes also his security entries, permissions, service order situations and default registers.
+    ''' </summary>
     Public Overrides Sub Gravar_Linha()
+        Dim Ordem_Anterior = Linha.Ordem
         MyBase.Gravar_Linha()
+        Gravar_Sublistas(Ordem_Anterior)
         If _Controlador_Filiais_Permitido IsNot Nothing Then _Controlador_Filiais_Permitido.Gravar(Linha.Ordem)
         If _Controlador_Filiais_Restrito IsNot Nothing Then _Controlador_Filiais_Restrito.Gravar(Linha.Ordem)
         If _Controlador_Op_Entradas IsNot Nothing Then _Controlador_Op_Entradas.Gravar(Linha.Ordem)
@@ -353,6 +358,204 @@ Public Class Classe_Funcionarios
             Return _Detalhe_Pais
         End Get
     End Property
+#End Region
+
+#Region "Permissões e listas da linha"
+    ''' <summary>
+    ''' Set by the employees screen on the controller it shares with its search: the row's security entries,
+    ''' permissions, service order situations and default registers are then written with the row.
+    ''' </summary>
+    Public Property Usar_Permissoes As Boolean
+
+    Private Function Ordem_Atual() As Integer
+        Return If(Linha Is Nothing, 0, Linha.Ordem)
+    End Function
+
+    ''' <summary>Another row becomes current: the lists bound to it are read again when next shown.</summary>
+    Public Overrides Property Linha As Funcionarios
+        Get
+            Return MyBase.Linha
+        End Get
+        Set(value As Funcionarios)
+            MyBase.Linha = value
+            For Each Nome In {"Controlador_Segurancas", "Controlador_Permissoes", "Controlador_Situacoes_OS", "Controlador_Historico", "Lista_Caixas_Padrao", "Permite_Selecionar_Caixa_Detalhe"}
+                Envia_Propriedade_Alterada(Nome)
+            Next
+        End Set
+    End Property
+
+    Private _Controlador_Funcionarios_Permissoes_Func As Classe_Funcionarios_Permissoes
+
+    ''' <summary>What the user logged in may see and do in the employees screen (its tabs).</summary>
+    Public ReadOnly Property Controlador_Funcionarios_Permissoes_Func As Classe_Funcionarios_Permissoes
+        Get
+            If _Controlador_Funcionarios_Permissoes_Func Is Nothing Then
+                Dim Usuario = TryCast(Ambiente.Usuario_Atual.Instancia, Funcionarios)
+                _Controlador_Funcionarios_Permissoes_Func = New Classe_Funcionarios_Permissoes(If(Usuario Is Nothing, 0, Usuario.Ordem))
+            End If
+            Return _Controlador_Funcionarios_Permissoes_Func
+        End Get
+    End Property
+
+    Private _Controlador_Segurancas As S9_Funcoes.Seguranca.Classe_Segurancas
+    Private _Segurancas_Ordem As Integer = -1
+
+    ''' <summary>
+    ''' The security entries of the employee of the row (table Segurancas, read by Classe_Segurancas.Consultar_Seguranca):
+    ''' an editable list, entries added or removed in it are written with the row.
+    ''' </summary>
+    Public ReadOnly Property Controlador_Segurancas As S9_Funcoes.Seguranca.Classe_Segurancas
+        Get
+            Dim Ordem = Ordem_Atual()
+            If _Controlador_Segurancas Is Nothing OrElse _Segurancas_Ordem <> Ordem Then
+                _Controlador_Segurancas = New S9_Funcoes.Seguranca.Classe_Segurancas()
+                _Controlador_Segurancas.Inicia_Lista_Editavel(GetType(Segurancas))
+                For Each Entrada In _Controlador_Segurancas.Contexto_Lista.Set(Of Segurancas)().Where(Function(S) S.Funcionario = Ordem).OrderBy(Function(S) S.Ordem).ToList()
+                    _Controlador_Segurancas.Lista.Add(Entrada)
+                Next
+                _Segurancas_Ordem = Ordem
+            End If
+            Return _Controlador_Segurancas
+        End Get
+    End Property
+
+    Private _Controlador_Permissoes As Classe_Permissoes_Funcionario
+
+    ''' <summary>The permissions (Funcionarios_Conf) of the employee of the row, by folder.</summary>
+    Public ReadOnly Property Controlador_Permissoes As Classe_Permissoes_Funcionario
+        Get
+            If _Controlador_Permissoes Is Nothing Then _Controlador_Permissoes = New Classe_Permissoes_Funcionario
+            If _Controlador_Permissoes.Ordem_Funcionario <> Ordem_Atual() Then _Controlador_Permissoes.Pesquisar(Ordem_Atual())
+            Return _Controlador_Permissoes
+        End Get
+    End Property
+
+    Private _Controlador_Situacoes_OS As Classe_Funcionarios_Situacoes_OS
+    Private _Situacoes_Ordem As Integer = -1
+
+    ''' <summary>The service order situations the employee of the row may use.</summary>
+    Public ReadOnly Property Controlador_Situacoes_OS As Classe_Funcionarios_Situacoes_OS
+        Get
+            If _Controlador_Situacoes_OS Is Nothing Then _Controlador_Situacoes_OS = New Classe_Funcionarios_Situacoes_OS
+            If _Situacoes_Ordem <> Ordem_Atual() Then
+                _Situacoes_Ordem = Ordem_Atual()
+                _Controlador_Situacoes_OS.Pesquisar(_Situacoes_Ordem, False)
+            End If
+            Return _Controlador_Situacoes_OS
+        End Get
+    End Property
+
+    Private _Controlador_Historico As Classe_Funcionarios_Historico
+
+    ''' <summary>The career history of the employee of the row.</summary>
+    Public ReadOnly Property Controlador_Historico As Classe_Funcionarios_Historico
+        Get
+            If _Controlador_Historico Is Nothing Then
+                _Controlador_Historico = New Classe_Funcionarios_Historico
+                _Controlador_Historico.Pesquisar(Ordem_Atual(), False)
+            ElseIf _Controlador_Historico.Ordem_Funcionario <> Ordem_Atual() Then
+                _Controlador_Historico.Pesquisar(Ordem_Atual(), False)
+            End If
+            Return _Controlador_Historico
+        End Get
+    End Property
+
+    Private _Controlador_Caixas_Padrao As Classe_Funcionarios_Caixas_Padrao
+
+    ''' <summary>The default registers of the employee, one per branch.</summary>
+    Public ReadOnly Property Controlador_Caixas_Padrao As Classe_Funcionarios_Caixas_Padrao
+        Get
+            If _Controlador_Caixas_Padrao Is Nothing Then _Controlador_Caixas_Padrao = New Classe_Funcionarios_Caixas_Padrao
+            Return _Controlador_Caixas_Padrao
+        End Get
+    End Property
+
+    ''' <summary>The branches with the default register of the employee of the row in each.</summary>
+    Public ReadOnly Property Lista_Caixas_Padrao As IList
+        Get
+            If Controlador_Caixas_Padrao.Carregado_Para <> Ordem_Atual() Then Controlador_Caixas_Padrao.Carregar(Ordem_Atual())
+            Return Controlador_Caixas_Padrao.Lista_Caixas_Padrao
+        End Get
+    End Property
+
+    ''' <summary>Whether the employee of the row may change the default register when he launches a movement.</summary>
+    Public Property Permite_Selecionar_Caixa_Detalhe As Boolean
+        Get
+            If Controlador_Caixas_Padrao.Carregado_Para <> Ordem_Atual() Then Controlador_Caixas_Padrao.Carregar(Ordem_Atual())
+            Return Controlador_Caixas_Padrao.Permite_Alterar
+        End Get
+        Set(value As Boolean)
+            Controlador_Caixas_Padrao.Permite_Alterar = value
+            Envia_Propriedade_Alterada("Permite_Selecionar_Caixa_Detalhe")
+        End Set
+    End Property
+
+    ''' <summary>Writes the lists read for the row (Ordem_Anterior: its key before it was written, 0 when new).</summary>
+    Private Sub Gravar_Sublistas(Ordem_Anterior As Integer)
+        If Not Usar_Permissoes Then Exit Sub
+        Dim Ordem = Linha.Ordem
+        If _Controlador_Segurancas IsNot Nothing AndAlso _Segurancas_Ordem = Ordem_Anterior Then
+            For Each Entrada As Segurancas In _Controlador_Segurancas.Lista
+                Entrada.Seta_Funcionario(Ordem)
+            Next
+            _Controlador_Segurancas.Gravar_Lista()
+            _Segurancas_Ordem = Ordem
+        End If
+        If _Controlador_Permissoes IsNot Nothing AndAlso _Controlador_Permissoes.Ordem_Funcionario = Ordem_Anterior Then _Controlador_Permissoes.Gravar(Ordem)
+        If _Controlador_Situacoes_OS IsNot Nothing AndAlso _Situacoes_Ordem = Ordem_Anterior Then
+            _Controlador_Situacoes_OS.Gravar(Ordem, Ordem_Anterior)
+            _Situacoes_Ordem = Ordem
+        End If
+        If _Controlador_Caixas_Padrao IsNot Nothing AndAlso _Controlador_Caixas_Padrao.Carregado_Para = Ordem_Anterior Then _Controlador_Caixas_Padrao.Gravar(Ordem)
+    End Sub
+
+    ''' <summary>Gives every other employee the security entries of the employee of the row (as they are in its list).</summary>
+    Public Sub Copiar_Permissoes_Para_Todos()
+        Dim Ordem = Ordem_Atual()
+        Dim Ordens As List(Of Integer)
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Ordens = Contexto.Set(Of Funcionarios)().Where(Function(F) F.Ordem <> Ordem).Select(Function(F) F.Ordem).ToList()
+        End Using
+        Copiar_Permissoes_Para_Alguns(Ordens)
+    End Sub
+
+    ''' <summary>Gives the employees of keys Ordens the security entries of the employee of the row, in place of theirs.</summary>
+    Public Sub Copiar_Permissoes_Para_Alguns(Ordens As IEnumerable(Of Integer))
+        Dim Origem = Controlador_Segurancas.Lista.Cast(Of Segurancas)().ToList()
+        Dim Destinos = Ordens.Where(Function(O) O <> Ordem_Atual()).Distinct().ToList()
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Tabela = Contexto.Set(Of Segurancas)()
+            Tabela.RemoveRange(Tabela.Where(Function(S) Destinos.Contains(S.Funcionario)).ToList())
+            For Each Destino In Destinos
+                For Each Entrada In Origem
+                    Tabela.Add(New Segurancas With {.Funcionario = Destino, .Codigo = Entrada.Codigo, .Grupo = Entrada.Grupo, .Opcao = Entrada.Opcao,
+                                                    .Gravar = Entrada.Gravar, .Alterar = Entrada.Alterar, .Apagar = Entrada.Apagar,
+                                                    .Habilita_Gravar = Entrada.Habilita_Gravar, .Habilita_Alterar = Entrada.Habilita_Alterar, .Habilita_Apagar = Entrada.Habilita_Apagar})
+                Next
+            Next
+            Contexto.SaveChanges()
+        End Using
+    End Sub
+#End Region
+
+#Region "Cópia de outro funcionário"
+    ''' <summary>The row read by Acha1_Pesquisa (another employee whose data are copied into Linha).</summary>
+    Public Property Linha_Pesquisa As Object
+
+    ''' <summary>Reads into Linha_Pesquisa, without tracking, the first row of T that meets the condition; Linha stays.</summary>
+    Public Function Acha1_Pesquisa(Of T As Class)(Condicao As Linq.Expressions.Expression(Of Func(Of T, Boolean))) As Boolean
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Linha_Pesquisa = Contexto.Set(Of T)().AsNoTracking().Where(Condicao).FirstOrDefault()
+        End Using
+        Return Linha_Pesquisa IsNot Nothing
+    End Function
+
+    ''' <summary>Tells the screens that the row and its code fields changed (after data were copied into it).</summary>
+    Public Sub Envia_Propriedade_Detalhes()
+        For Each Nome In {"Linha", "Detalhe_Filial", "Detalhe_Cli_For", "Detalhe_Pais"}
+            Envia_Propriedade_Alterada(Nome)
+        Next
+    End Sub
 #End Region
 
 End Class
