@@ -34,7 +34,7 @@ Partial Public Class Tela_Contas_Bancarias
 
 #Region "Carregando Estrutura de Telas"
 
-    Private WithEvents _Dialogo_Modal As Dialogo
+    Private WithEvents _Dialogo_Modal As S9_Funcoes.Dialogo
 
     ''' <summary>
     ''' Tooltips and permissions are applied only when a parent was set before Loaded.

@@ -357,7 +357,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
 #Region "Interface Menus"
     '//Implementação do Menu Fiscal 
-    Public ReadOnly Property Menu_Principal As JaltaRioControls.JaltaRioMenu_Principal Implements ITela_Menu_Principal.Menu_Principal
+    Public ReadOnly Property Menu_Principal As JaltaRioControls.JaltaRioMenu_Principal Implements ITela_Pai_Menu_Fiscal.Menu_Principal
         Get
             Return Me.Menu_Pai
         End Get

@@ -53,7 +53,7 @@ Partial Public Class Tela_Plano_Contas_Nivel1
 #Region "Carregando Estrutura de Telas"
 
     ' Carrega Listagem	
-    Private WithEvents _Dialogo_Modal As Dialogo
+    Private WithEvents _Dialogo_Modal As S9_Funcoes.Dialogo
 
     ''' <summary>
     ''' Tooltips and permissions are applied only when a parent was set before Loaded.

@@ -59,7 +59,7 @@ Partial Public Class UC_Tela_Transportadora
 #Region "Carregando Estrutura de Telas"
 
     ' Carrega Listagem	
-    Private WithEvents _Dialogo_Modal As Dialogo
+    Private WithEvents _Dialogo_Modal As S9_Funcoes.Dialogo
 
     ''' <summary>
     ''' Tooltips and permissions are applied only when a parent was set before Loaded.
