@@ -2,7 +2,8 @@ Imports System.Collections.ObjectModel
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
-''' Row of the table Frete.
+''' Row of the table Frete: a freight register, a carrier (Tipo_Transporte "T") or the own fleet ("P"),
+''' with its prices per state (Frete_Estado).
 ''' </summary>
 Public Class Frete
     Inherits BindableBase
@@ -54,6 +55,16 @@ Public Class Frete
         End Get
         Set(value As String)
             SetProperty(_Nome, value)
+        End Set
+    End Property
+
+    Private _Tipo_Transporte As String
+    Public Property Tipo_Transporte As String
+        Get
+            Return _Tipo_Transporte
+        End Get
+        Set(value As String)
+            SetProperty(_Tipo_Transporte, value)
         End Set
     End Property
 

@@ -97,6 +97,76 @@ Public Class View_Transporte_Proprio
         End Set
     End Property
 
+    Private _Nome As String
+    Public Property Nome As String
+        Get
+            Return _Nome
+        End Get
+        Set(value As String)
+            SetProperty(_Nome, value)
+        End Set
+    End Property
+
+    Private _Placa_UF As String
+    Public Property Placa_UF As String
+        Get
+            Return _Placa_UF
+        End Get
+        Set(value As String)
+            SetProperty(_Placa_UF, value)
+        End Set
+    End Property
+
+    Private _RNTC As String
+    Public Property RNTC As String
+        Get
+            Return _RNTC
+        End Get
+        Set(value As String)
+            SetProperty(_RNTC, value)
+        End Set
+    End Property
+
+    Private _Volume As Decimal
+    Public Property Volume As Decimal
+        Get
+            Return _Volume
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Volume, value)
+        End Set
+    End Property
+
+    Private _Peso As Decimal
+    Public Property Peso As Decimal
+        Get
+            Return _Peso
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Peso, value)
+        End Set
+    End Property
+
+    Private _Ordem_Responsavel As Integer
+    Public Property Ordem_Responsavel As Integer
+        Get
+            Return _Ordem_Responsavel
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Responsavel, value)
+        End Set
+    End Property
+
+    Private _Observacao As String
+    Public Property Observacao As String
+        Get
+            Return _Observacao
+        End Get
+        Set(value As String)
+            SetProperty(_Observacao, value)
+        End Set
+    End Property
+
     Private _Lista_Movimento_Entrega As List(Of View_Movimento_Entrega)
     <NotMapped>
     Public Property Lista_Movimento_Entrega As List(Of View_Movimento_Entrega)

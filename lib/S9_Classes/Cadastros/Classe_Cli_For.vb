@@ -416,6 +416,16 @@ Public Class Classe_Cli_For
         End Get
     End Property
 
+    Private _Detalhe_Transportadora As Detalhes_Sub_Tabela(Of Frete)
+
+    ''' <summary>The row's usual carrier (Ordem_Transportadora, a Frete of transport type "T").</summary>
+    Public ReadOnly Property Detalhe_Transportadora As Detalhes_Sub_Tabela(Of Frete)
+        Get
+            If _Detalhe_Transportadora Is Nothing Then _Detalhe_Transportadora = New Detalhes_Sub_Tabela(Of Frete)(Conexao, "Codigo", "Nome", "Ordem", 0, Function(F) F.Tipo_Transporte = "T")
+            Return _Detalhe_Transportadora
+        End Get
+    End Property
+
     Private _Detalhe_Op_Saida As Detalhes_Sub_Tabela(Of Operacoes)
 
     ''' <summary>The default exit operation of the row.</summary>
