@@ -548,7 +548,8 @@ Partial Public Class Tela_Plano_Contas_Nivel2_Basico
         e.Handled = True
         ' The handling is queued on the UI thread through the dispatcher instead of running
         ' inside the controller's event.
-        Me.Dispatcher.BeginInvoke(New UiCallback(Sub() terminou_Pesquisar(e)))
+        Me.Dispatcher.BeginInvoke(New UiCallback(Sub()
+                                                   End Sub))
 
     End Sub
 

@@ -16,6 +16,29 @@ Public Class Classe_Administradora_Cartoes
     Public ReadOnly Property Controlador_Cartao_Filial As New Classe_Administradora_Cartoes_Filial
 
     Private _Controlador_Permissoes As Permissoes_Administradora_Cartoes
+    Private _Controlador_Filtro As Classe_Configuracoes_Filtros_Administradora_Cartoes
+
+    ''' <summary>The filters of the search (kinds of card, brand, branch), kept per user (read on first use).</summary>
+    Public ReadOnly Property Controlador_Filtro As Classe_Configuracoes_Filtros_Administradora_Cartoes
+        Get
+            If _Controlador_Filtro Is Nothing Then _Controlador_Filtro = New Classe_Configuracoes_Filtros_Administradora_Cartoes(True)
+            Return _Controlador_Filtro
+        End Get
+    End Property
+
+    Protected Overrides Function Filtros_Busca(Consulta As IQueryable(Of Administradoras_Cartao), Contexto As S9DbContext) As IQueryable(Of Administradoras_Cartao)
+        Return Controlador_Filtro.Aplicar(Consulta, Contexto)
+    End Function
+
+    ''' <summary>
+    ''' Tells the bound buttons of the branch ranges (add, edit, copy, remove) to read their state again, after the
+    ''' ranges or the permissions changed.
+    ''' </summary>
+    Public Sub Atualiza_Propriedades_Botoes()
+        Controlador_Cartao_Filial.Envia_Propriedade_Alterada("Lista_Tem_Registros")
+        Envia_Propriedade_Alterada("Controlador_Permissoes")
+        Envia_Propriedade_Alterada("Controlador_Cartao_Filial")
+    End Sub
 
     ''' <summary>What the employee logged in may do with the administrator's branches (read on first use).</summary>
     Public ReadOnly Property Controlador_Permissoes As Permissoes_Administradora_Cartoes

@@ -118,8 +118,13 @@ Public MustInherit Class Classe_Financeiro_Cadastro_Base(Of T As {Class, New})
     ''' Lists the rows whose name contains Texto or whose code is Texto (all of them for an empty text), by code.
     ''' </summary>
     Public Overloads Sub Pesquisar(Texto As String) Implements IClasse_Dados_Busca_Simples.Pesquisar
-        Executa_Pesquisa(Filtrar(Linhas(Contexto_Lista), Texto), 1)
+        Executa_Pesquisa(Filtrar(Filtros_Busca(Linhas(Contexto_Lista), Contexto_Lista), Texto), 1)
     End Sub
+
+    ''' <summary>The rows the search screen's own filters leave (all of them unless a register has such filters).</summary>
+    Protected Overridable Function Filtros_Busca(Consulta As IQueryable(Of T), Contexto As S9DbContext) As IQueryable(Of T)
+        Return Consulta
+    End Function
 
     ''' <summary>The rows of the query whose name contains Texto or whose code is Texto, ordered by code.</summary>
     Protected Shared Function Filtrar(Consulta As IQueryable(Of T), Texto As String) As IQueryable(Of T)
@@ -138,7 +143,7 @@ Public MustInherit Class Classe_Financeiro_Cadastro_Base(Of T As {Class, New})
     End Function
 
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
-        Return Filtrar(Linhas(Contexto_Pesquisa), "")
+        Return Filtrar(Filtros_Busca(Linhas(Contexto_Pesquisa), Contexto_Pesquisa), "")
     End Function
 
 End Class

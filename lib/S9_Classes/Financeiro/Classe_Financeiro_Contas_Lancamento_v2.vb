@@ -95,11 +95,26 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
         End If
     End Sub
 
-    ''' <summary>Checks the account (Validar_Conta) and writes it; an account typed with no base value takes its total.</summary>
+    ''' <summary>
+    ''' The next Gravar_Linha corrects the data of an account already written (screen
+    ''' Tela_Contas_Pagar_Receber_Lancamento_Correcao) instead of entering one; cleared by the save.
+    ''' </summary>
+    Public Property Corrigir_Dados As Boolean
+
+    ''' <summary>
+    ''' Checks the account (Validar_Conta) and writes it; an account typed with no base value takes its total. A
+    ''' correction (Corrigir_Dados) writes only an account already written and not cancelled, with its values as they are.
+    ''' </summary>
     Public Overrides Sub Gravar_Linha()
         Validar_Conta()
-        If Linha.Valor_Base = 0 Then Linha.Valor_Base = Linha.Valor_Total
+        If Corrigir_Dados Then
+            If Linha.Ordem = 0 Then Throw New Campo_Incorreto("Conta", "Só contas já gravadas podem ser corrigidas.")
+            If Linha.Situacao = Codigo(Situacao_Conta.Cancelada) Then Throw New Campo_Incorreto("Situação", "Contas canceladas não podem ser corrigidas.")
+        ElseIf Linha.Valor_Base = 0 Then
+            Linha.Valor_Base = Linha.Valor_Total
+        End If
         MyBase.Gravar_Linha()
+        Corrigir_Dados = False
     End Sub
 
     ''' <summary>
