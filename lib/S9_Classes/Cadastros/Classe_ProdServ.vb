@@ -513,6 +513,13 @@ Public Class Classe_ProdServ
     Public Sub Inicializa_Serie()
         _Controlador_Series = New Classe_ProdServ_Series(If(Linha Is Nothing, 0, Linha.Ordem))
     End Sub
+
+    ''' <summary>Whether the current product's stock was started (a movement effected it): its kind no longer changes.</summary>
+    Public ReadOnly Property Estoque_Ja_Iniciado As Boolean
+        Get
+            Return Linha IsNot Nothing AndAlso Linha.Ordem <> 0 AndAlso Classe_ProdServ_Estoque.Estoque_Inicializado(Linha.Ordem)
+        End Get
+    End Property
 #End Region
 
 End Class

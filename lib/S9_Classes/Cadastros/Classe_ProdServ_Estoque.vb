@@ -1,0 +1,41 @@
+Imports S9_Ambiente
+Imports S9_Classe_Dados
+
+''' <summary>
+''' The stock of a product. No table holds stock quantities: a product's stock in a branch is what the movements of that
+''' branch whose stock was effected (the items' Estoque_Efetivado) brought in (entries, Tipo_Operacao "E") less what they
+''' took out (exits, "S").
+''' </summary>
+Public Class Classe_ProdServ_Estoque
+
+    ''' <summary>
+    ''' The stock of the product in the branch Ordem_Filial, or in every branch when Todas_Filiais is set.
+    ''' </summary>
+    Public Shared Function Quantidade_Em_Estoque(Ordem_Prod_Serv As Integer, Ordem_Filial As Integer, Optional Todas_Filiais As Boolean = False) As Decimal
+        Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+            Return Saldo(Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking(), Contexto.Set(Of Movimento)().AsNoTracking(), Ordem_Prod_Serv, If(Todas_Filiais, 0, Ordem_Filial))
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' The entries less the exits of the product in the effected items of the movements (of the branch Ordem_Filial; 0:
+    ''' every branch).
+    ''' </summary>
+    Public Shared Function Saldo(Itens As IQueryable(Of View_Movimento_Prod_Serv), Movimentos As IQueryable(Of Movimento), Ordem_Prod_Serv As Integer, Ordem_Filial As Integer) As Decimal
+        Dim Entrada = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada))
+        Dim Efetivados = From I In Itens
+                         Join M In Movimentos On I.Ordem_Movimento Equals M.Ordem
+                         Where I.Ordem_Prod_Serv = Ordem_Prod_Serv AndAlso I.Estoque_Efetivado <> 0 AndAlso Not I.Linha_Excluida AndAlso
+                               (Ordem_Filial = 0 OrElse M.Ordem_Filial = Ordem_Filial)
+                         Select If(M.Tipo_Operacao = Entrada, I.Quantidade, -I.Quantidade)
+        Return If(Efetivados.Sum(Function(Q) CType(Q, Decimal?)), 0D)
+    End Function
+
+    ''' <summary>Whether the product's stock was started: some movement effected its stock.</summary>
+    Public Shared Function Estoque_Inicializado(Ordem_Prod_Serv As Integer) As Boolean
+        Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+            Return Contexto.Set(Of View_Movimento_Prod_Serv)().Any(Function(I) I.Ordem_Prod_Serv = Ordem_Prod_Serv AndAlso I.Estoque_Efetivado <> 0 AndAlso Not I.Linha_Excluida)
+        End Using
+    End Function
+
+End Class

@@ -1,0 +1,26 @@
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports Xunit
+
+Public Class ProdServ_Estoque_Testes
+
+    <Fact>
+    Public Sub Estoque_soma_entradas_e_subtrai_saidas_efetivadas_da_filial()
+        Dim Movimentos As New List(Of Movimento) From {
+            New Movimento With {.Ordem = 1, .Ordem_Filial = 1, .Tipo_Operacao = "E"},
+            New Movimento With {.Ordem = 2, .Ordem_Filial = 1, .Tipo_Operacao = "S"},
+            New Movimento With {.Ordem = 3, .Ordem_Filial = 2, .Tipo_Operacao = "E"}}
+        Dim Itens As New List(Of View_Movimento_Prod_Serv) From {
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 9, .Quantidade = 10, .Estoque_Efetivado = 1},
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 2, .Ordem_Prod_Serv = 9, .Quantidade = 3, .Estoque_Efetivado = 1},
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 2, .Ordem_Prod_Serv = 9, .Quantidade = 4, .Estoque_Efetivado = 0},
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 2, .Ordem_Prod_Serv = 9, .Quantidade = 5, .Estoque_Efetivado = 1, .Linha_Excluida = True},
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 8, .Quantidade = 6, .Estoque_Efetivado = 1},
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 3, .Ordem_Prod_Serv = 9, .Quantidade = 2, .Estoque_Efetivado = 1}}
+
+        Assert.Equal(7D, Classe_ProdServ_Estoque.Saldo(Itens.AsQueryable(), Movimentos.AsQueryable(), 9, 1))
+        Assert.Equal(9D, Classe_ProdServ_Estoque.Saldo(Itens.AsQueryable(), Movimentos.AsQueryable(), 9, 0))
+        Assert.Equal(0D, Classe_ProdServ_Estoque.Saldo(Itens.AsQueryable(), Movimentos.AsQueryable(), 7, 0))
+    End Sub
+
+End Class
