@@ -166,4 +166,44 @@ Public Class Layout_Impressao
         End Set
     End Property
 
+    Private _Etiqueta_Altura As Decimal
+    Public Property Etiqueta_Altura As Decimal
+        Get
+            Return _Etiqueta_Altura
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Etiqueta_Altura, value)
+        End Set
+    End Property
+
+    Private _Etiqueta_Largura As Decimal
+    Public Property Etiqueta_Largura As Decimal
+        Get
+            Return _Etiqueta_Largura
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Etiqueta_Largura, value)
+        End Set
+    End Property
+
+    Private _Modelo_Etiqueta As String
+    Public Property Modelo_Etiqueta As String
+        Get
+            Return _Modelo_Etiqueta
+        End Get
+        Set(value As String)
+            SetProperty(_Modelo_Etiqueta, value)
+        End Set
+    End Property
+
+    Private _Colunas As Integer
+    Public Property Colunas As Integer
+        Get
+            Return _Colunas
+        End Get
+        Set(value As Integer)
+            SetProperty(_Colunas, value)
+        End Set
+    End Property
+
 End Class

@@ -26,4 +26,24 @@ Public Class Layout_Impressao_Linhas_Etiqueta
         End Set
     End Property
 
+    Private _Linha As Integer
+    Public Property Linha As Integer
+        Get
+            Return _Linha
+        End Get
+        Set(value As Integer)
+            SetProperty(_Linha, value)
+        End Set
+    End Property
+
+    Private _Tamanho As String
+    Public Property Tamanho As String
+        Get
+            Return _Tamanho
+        End Get
+        Set(value As String)
+            SetProperty(_Tamanho, value)
+        End Set
+    End Property
+
 End Class

@@ -116,12 +116,12 @@ Public Class Layout_Impressao_Linhas_Variaveis
         End Set
     End Property
 
-    Private _Linha As String
-    Public Property Linha As String
+    Private _Linha As Integer
+    Public Property Linha As Integer
         Get
             Return _Linha
         End Get
-        Set(value As String)
+        Set(value As Integer)
             SetProperty(_Linha, value)
         End Set
     End Property
@@ -173,6 +173,16 @@ Public Class Layout_Impressao_Linhas_Variaveis
         End Get
         Set(value As String)
             SetProperty(_Ultima_Linha, value)
+        End Set
+    End Property
+
+    Private _Ordem_Layout_Impressao As Integer
+    Public Property Ordem_Layout_Impressao As Integer
+        Get
+            Return _Ordem_Layout_Impressao
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Layout_Impressao, value)
         End Set
     End Property
 
