@@ -588,6 +588,87 @@ Public MustInherit Class Classe_Movimento
     End Function
 #End Region
 
+#Region "Itens e modelo da nota"
+
+    ''' <summary>
+    ''' Adds the item being entered (Controlador_Itens.Linha) to the movement's items, checked first
+    ''' when Validar; an effected movement takes no more items. The totals are worked out again.
+    ''' </summary>
+    Public Sub Adiciona_Prod_Serv(Validar As Boolean)
+        Verifica_Movimento_Nao_Efetivado()
+        If Validar Then Controlador_Itens.Validar_Item(Controlador_Itens.Linha, True)
+        Controlador_Itens.Lista_Adiciona_Linha(Controlador_Itens.Linha)
+        Movimento_Alterado = True
+        Calcula_Campos_Totalizadores(Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' Ends the editing of an item already in the list (Controlador_Itens.Linha), checked first when
+    ''' Validar; the totals are worked out again.
+    ''' </summary>
+    Public Sub Edita_Prod_Serv(Validar As Boolean)
+        Verifica_Movimento_Nao_Efetivado()
+        If Validar Then Controlador_Itens.Validar_Item(Controlador_Itens.Linha, True)
+        Controlador_Itens.Linha.Editando = False
+        Movimento_Alterado = True
+        Calcula_Campos_Totalizadores(Nothing)
+    End Sub
+
+    ''' <summary>Adds the item given (it becomes the item being entered), checked first.</summary>
+    Public Function Adiciona_Prod_Serv(Item As Movimento_Item) As Task
+        Controlador_Itens.Linha = Item
+        Adiciona_Prod_Serv(True)
+        Return Task.CompletedTask
+    End Function
+
+    ''' <summary>Ends the editing of the item given (an item of the list), checked first.</summary>
+    Public Sub Edita_Prod_Serv(Item As Movimento_Item)
+        Controlador_Itens.Linha = Item
+        Edita_Prod_Serv(True)
+    End Sub
+
+    Private Sub Verifica_Movimento_Nao_Efetivado()
+        If Linha Is Nothing Then Exit Sub
+        Dim Financeiro = If(String.IsNullOrEmpty(Linha.Efetivado_Financeiro), "False", Linha.Efetivado_Financeiro)
+        If Linha.Efetivado_Estoque.GetValueOrDefault <> 0 OrElse CBool(Financeiro) Then
+            Throw New S9_Excecao.Excecoes.Movimento.Movimentacao_Ja_Efetivada("A " & Entrada_Saida_Minusculo & " já foi efetivada; os itens não podem ser alterados.")
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Checks the note model chosen for the movement: a model only for an operation that issues
+    ''' notes, and another model than the screen's default only when the settings let it change.
+    ''' </summary>
+    Public Sub Valida_Modelo_Nota()
+        If Linha Is Nothing OrElse String.IsNullOrEmpty(Linha.Modelo_Nota) Then Exit Sub
+        If Controlador_Operacoes.Linha IsNot Nothing AndAlso Not Controlador_Operacoes.Linha.Permite_Nota Then
+            Throw New Campo_Incorreto("Modelo_Nota", "A operação do movimento não emite nota; o modelo da nota não pode ser informado.")
+        End If
+        If Not Configuracoes_Movimento.ALTERAR_MODELO_NOTA_PADRAO AndAlso Not String.IsNullOrEmpty(Configuracoes_Movimento.MODELO_NOTA_PADRAO) AndAlso
+           Linha.Modelo_Nota <> Configuracoes_Movimento.MODELO_NOTA_PADRAO Then
+            Throw New Campo_Incorreto("Modelo_Nota", "A tela não está configurada para alterar o modelo de nota padrão.")
+        End If
+    End Sub
+
+    ''' <summary>Whether a customer's overdue accounts are looked up when typed (shown or refusing sales, by the settings).</summary>
+    Public ReadOnly Property Pesquisar_Contas_Atrasadas_Cli_For As Boolean
+        Get
+            With Configuracoes_Movimento
+                Return .DIGITAR_CLIENTE_EXIBIR_CONTAS_ATRASO OrElse .NAO_VENDER_AVISTA_PRAZO_CLIENTE_CONTAS_ATRASO OrElse
+                       .NAO_VENDER_CARTAO_CLIENTE_CONTAS_ATRASO OrElse .NAO_VENDER_PRAZO_CLIENTE_CONTAS_ATRASO
+            End With
+        End Get
+    End Property
+
+    ''' <summary>Days after the due date before an account counts as overdue (PRAZO_DIAS_APOS_VENCIMENTO_CONSIDERAR_ATRASO).</summary>
+    Public ReadOnly Property Prazo_Dias_Considerar_Atraso_Contas As Integer
+        Get
+            Return Configuracoes_Movimento.PRAZO_DIAS_APOS_VENCIMENTO_CONSIDERAR_ATRASO
+        End Get
+    End Property
+
+#End Region
+
 #Region "Log"
 
     ''' <summary>
