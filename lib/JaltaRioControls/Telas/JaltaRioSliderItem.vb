@@ -8,6 +8,10 @@ Public Class JaltaRioSliderItem
     ''' <summary>The page of the tab, created from its type when needed.</summary>
     Friend Function Pagina() As Object
         If UserControl Is Nothing AndAlso TypeOf Content Is UIElement Then UserControl = Content
+        If TypeOf UserControl Is String Then
+            Dim Tipo_Nomeado = Tipo_Da_Pagina(CStr(UserControl))
+            If Tipo_Nomeado IsNot Nothing Then UserControl = Activator.CreateInstance(Tipo_Nomeado)
+        End If
         If UserControl Is Nothing Then
             Dim Tipo = If(UserControl_Type, UserControlType)
             If Tipo IsNot Nothing Then UserControl = Activator.CreateInstance(Tipo)
@@ -15,7 +19,23 @@ Public Class JaltaRioSliderItem
         Return UserControl
     End Function
 
+    ''' <summary>The page class a tab names in XAML by its name (UserControl="UC_..."), among the loaded assemblies.</summary>
+    Private Shared Function Tipo_Da_Pagina(Nome As String) As Type
+        For Each Montagem In AppDomain.CurrentDomain.GetAssemblies().Where(Function(A) Not A.IsDynamic)
+            Dim Tipos As Type()
+            Try
+                Tipos = Montagem.GetTypes()
+            Catch ex As Reflection.ReflectionTypeLoadException
+                Tipos = ex.Types.Where(Function(T) T IsNot Nothing).ToArray()
+            End Try
+            Dim Tipo = Tipos.FirstOrDefault(Function(T) T.Name = Nome AndAlso GetType(UIElement).IsAssignableFrom(T) AndAlso Not T.IsAbstract)
+            If Tipo IsNot Nothing Then Return Tipo
+        Next
+        Return Nothing
+    End Function
+
     Friend Function E_Do_Tipo(Tipo As Type) As Boolean
+        If TypeOf UserControl Is String Then Return Tipo.Name = CStr(UserControl)
         If UserControl IsNot Nothing Then Return Tipo.IsInstanceOfType(UserControl)
         If TypeOf Content Is UIElement Then Return Tipo.IsInstanceOfType(Content)
         Dim Tipo_Pagina = If(UserControl_Type, UserControlType)

@@ -236,4 +236,8 @@ Public Class Funcionarios
         End Set
     End Property
 
+    ''' <summary>The permissions (Funcionarios_Conf) of the employee as the employees register holds them.</summary>
+    <System.ComponentModel.DataAnnotations.Schema.NotMapped>
+    Public Property Permissoes As List(Of Funcionarios_Conf)
+
 End Class

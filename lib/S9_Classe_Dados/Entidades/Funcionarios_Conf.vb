@@ -131,4 +131,28 @@ Public Class Funcionarios_Conf
         End Set
     End Property
 
+    ''' <summary>What the next write does with a copy of the permission (Inclusao: it is added for its employee).</summary>
+    <System.ComponentModel.DataAnnotations.Schema.NotMapped>
+    Public Property Acao As Acao_Crud
+
+    ''' <summary>The employee the permission was read with (a copy has none).</summary>
+    <System.ComponentModel.DataAnnotations.Schema.NotMapped>
+    Public Property Funcionario As Object
+
+    ''' <summary>The code of that employee (a copy has none).</summary>
+    <System.ComponentModel.DataAnnotations.Schema.NotMapped>
+    Public Property Codigo_Funcionario As Object
+
+    ''' <summary>The permission it was copied from (cleared when the copy goes to another employee).</summary>
+    <System.ComponentModel.DataAnnotations.Schema.NotMapped>
+    Public Property Permissao_Pai As Object
+
+    ''' <summary>A new permission with the same screen, folder, ID and values, tied to no employee yet.</summary>
+    Public Function Conversao_Classe() As Funcionarios_Conf
+        Return New Funcionarios_Conf With {.Tela = Tela, .Pasta = Pasta, .ID = ID, .Cabecalho = Cabecalho, .Template = Template,
+                                           .Corporate = Corporate, .Corporate_Plus = Corporate_Plus, .Valor_Boolean = Valor_Boolean,
+                                           .Valor = Valor, .Valor_Money = Valor_Money, .Ordem_Funcionario = Ordem_Funcionario,
+                                           .Funcionario = Funcionario, .Codigo_Funcionario = Codigo_Funcionario, .Permissao_Pai = Me}
+    End Function
+
 End Class

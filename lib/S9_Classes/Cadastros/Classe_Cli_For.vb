@@ -447,4 +447,40 @@ Public Class Classe_Cli_For
     End Property
 #End Region
 
+#Region "Cadastro do funcionário como fornecedor"
+    ''' <summary>Reads the settings of the register anew (the employees screen does it before it makes an employee's register).</summary>
+    Public Sub Instanciar_Configuracoes_Cli_For()
+        _Configuracao = New Classe_Cli_For_Configuracoes
+    End Sub
+
+    ''' <summary>
+    ''' Makes the customer/supplier register of the employee (type "U", employee) from his name, document and address,
+    ''' with the code Codigo when Informar_Codigo (checked against the other registers and the employees' code range),
+    ''' otherwise the next free code of that range; the new row stays in Linha.
+    ''' </summary>
+    Public Sub Gravar_Funcionario_Cli_For(Funcionario As Funcionarios, Informar_Codigo As Boolean, Codigo As Long)
+        If Funcionario Is Nothing OrElse String.IsNullOrWhiteSpace(Funcionario.Nome) Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Nome", "Informe o nome do funcionário antes de cadastrá-lo como fornecedor.")
+        Nova_Linha()
+        Linha.Tipo = "U"
+        Linha.Nome = Funcionario.Nome
+        Linha.CPF = Funcionario.CPF
+        Linha.Endereco = Funcionario.Endereco
+        Linha.Bairro = Funcionario.Bairro
+        Linha.Cidade = Funcionario.Cidade
+        Linha.Estado = Funcionario.Estado
+        Linha.CEP = Funcionario.CEP
+        Dim Faixa = Configuracao.Faixa_Codigo(Linha.Tipo)
+        If Informar_Codigo Then
+            If Codigo <= 0 Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Código", "Informe o código do fornecedor.")
+            Verificar_Faixa(Codigo, Faixa.Item1, Faixa.Item2)
+            Linha.Codigo = Codigo.ToString()
+            Dim Repetido = Busca_Codigo_Repetido(Linha.Codigo)
+            If Repetido <> "" Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Incorreto("Código", "O código já é usado por " & Repetido & ".")
+        Else
+            Proximo_Codigo(Faixa.Item2, Faixa.Item1)
+        End If
+        Gravar_Linha()
+    End Sub
+#End Region
+
 End Class

@@ -378,7 +378,7 @@ Public Class Classe_Funcionarios
         End Get
         Set(value As Funcionarios)
             MyBase.Linha = value
-            For Each Nome In {"Controlador_Segurancas", "Controlador_Permissoes", "Controlador_Situacoes_OS", "Controlador_Historico", "Lista_Caixas_Padrao", "Permite_Selecionar_Caixa_Detalhe"}
+            For Each Nome In {"Controlador_Segurancas", "Controlador_Permissoes", "Controlador_Situacoes_OS", "Controlador_Historico", "Controlador_Tab_Bloqueadas", "Lista_Caixas_Padrao", "Permite_Selecionar_Caixa_Detalhe"}
                 Envia_Propriedade_Alterada(Nome)
             Next
         End Set
@@ -490,6 +490,42 @@ Public Class Classe_Funcionarios
         End Set
     End Property
 
+    Private _Controlador_Lista_Funcionarios As Classe_Lista_Funcionarios_Permissoes
+
+    ''' <summary>
+    ''' The employees the permissions of the row may be copied to (read on first use); Linha.Permissoes then holds
+    ''' the permissions of the row as the permissions tab shows them. The copies are written with the row.
+    ''' </summary>
+    Public ReadOnly Property Controlador_Lista_Funcionarios As Classe_Lista_Funcionarios_Permissoes
+        Get
+            If _Controlador_Lista_Funcionarios Is Nothing Then _Controlador_Lista_Funcionarios = New Classe_Lista_Funcionarios_Permissoes
+            If Linha IsNot Nothing Then Linha.Permissoes = Controlador_Permissoes.Lista.Cast(Of Funcionarios_Conf)().ToList()
+            Return _Controlador_Lista_Funcionarios
+        End Get
+    End Property
+
+    Private _Controlador_Tab_Bloqueadas As Classe_Funcionarios_Tab_Bloqueadas
+    Private _Controlador_Tabelas As List(Of Tabelas_Preco)
+
+    ''' <summary>The price tables of the employee of the row (read when the tab asks for them).</summary>
+    Public ReadOnly Property Controlador_Tab_Bloqueadas As Classe_Funcionarios_Tab_Bloqueadas
+        Get
+            If _Controlador_Tab_Bloqueadas Is Nothing Then _Controlador_Tab_Bloqueadas = New Classe_Funcionarios_Tab_Bloqueadas
+            If _Controlador_Tab_Bloqueadas.Ordem_Funcionario <> Ordem_Atual() Then
+                _Controlador_Tab_Bloqueadas.Pesquisar(Ordem_Atual())
+                _Controlador_Tabelas = _Controlador_Tab_Bloqueadas.Tabelas()
+            End If
+            Return _Controlador_Tab_Bloqueadas
+        End Get
+    End Property
+
+    ''' <summary>The price tables of the system, read with the employee's tables (Nothing before the tab read them).</summary>
+    Public ReadOnly Property Controlador_Tabelas As List(Of Tabelas_Preco)
+        Get
+            Return _Controlador_Tabelas
+        End Get
+    End Property
+
     ''' <summary>Writes the lists read for the row (Ordem_Anterior: its key before it was written, 0 when new).</summary>
     Private Sub Gravar_Sublistas(Ordem_Anterior As Integer)
         If Not Usar_Permissoes Then Exit Sub
@@ -507,6 +543,8 @@ Public Class Classe_Funcionarios
             _Situacoes_Ordem = Ordem
         End If
         If _Controlador_Caixas_Padrao IsNot Nothing AndAlso _Controlador_Caixas_Padrao.Carregado_Para = Ordem_Anterior Then _Controlador_Caixas_Padrao.Gravar(Ordem)
+        If _Controlador_Tab_Bloqueadas IsNot Nothing AndAlso _Controlador_Tab_Bloqueadas.Ordem_Funcionario = Ordem_Anterior AndAlso Ordem_Anterior <> 0 Then _Controlador_Tab_Bloqueadas.Gravar_Lista()
+        If _Controlador_Lista_Funcionarios IsNot Nothing Then _Controlador_Lista_Funcionarios.Gravar()
     End Sub
 
     ''' <summary>Gives every other employee the security entries of the employee of the row (as they are in its list).</summary>
