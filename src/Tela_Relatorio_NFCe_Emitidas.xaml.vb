@@ -158,7 +158,7 @@ Partial Public Class Tela_Relatorio_NFCe_Emitidas
 
         End If
 
-        Exibir_Tela(Tela_Espera, Tela_Raiz, Tela_Em_Si, False, 300, 0, True, AddressOf RevealScreen, Nothing, True, Nothing)
+        Exibir_Tela(Tela_Espera, Tela_Raiz, Tela_Em_Si, False, 300, 0, True, AddressOf QueueOpenReports, Nothing, True, Nothing)
 
     End Sub
 
