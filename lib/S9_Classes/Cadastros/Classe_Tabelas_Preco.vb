@@ -40,4 +40,34 @@ Public Class Classe_Tabelas_Preco
         Return Consulta.OrderBy(Function(T) T.Nome).ThenBy(Function(T) T.Ordem)
     End Function
 
+#Region "Plano de pagamento"
+    ''' <summary>The payment plan of the current table (its installments).</summary>
+    Public ReadOnly Property Controlador_Configura_Tabela_Divisao As New Classe_Configuracoes_Tabelas_Divisao
+
+    ''' <summary>How many installments the current table had when read (the screen compares the plan with it).</summary>
+    Public ReadOnly Property Quantidade_Parcelas As Integer
+
+    ''' <summary>Starts a new table with an empty payment plan.</summary>
+    Public Overrides Sub Nova_Linha()
+        MyBase.Nova_Linha()
+        Controlador_Configura_Tabela_Divisao.Pesquisar(0)
+        _Quantidade_Parcelas = 0
+    End Sub
+
+    ''' <summary>Reads a table with its payment plan.</summary>
+    Public Overrides Function Acha1(Condicao As Linq.Expressions.Expression(Of Func(Of Tabelas_Preco, Boolean)), Optional Incluir As String() = Nothing, Optional Novo_Contexto As Boolean = False) As Boolean
+        Dim Achou = MyBase.Acha1(Condicao, Incluir, Novo_Contexto)
+        Controlador_Configura_Tabela_Divisao.Pesquisar(If(Achou, Linha.Ordem, 0))
+        _Quantidade_Parcelas = Controlador_Configura_Tabela_Divisao.Lista.Count
+        Return Achou
+    End Function
+
+    ''' <summary>Writes the table and then its payment plan.</summary>
+    Public Overrides Sub Gravar_Linha()
+        MyBase.Gravar_Linha()
+        Controlador_Configura_Tabela_Divisao.Gravar_Lista(Linha.Ordem)
+        _Quantidade_Parcelas = Controlador_Configura_Tabela_Divisao.Lista.Count
+    End Sub
+#End Region
+
 End Class
