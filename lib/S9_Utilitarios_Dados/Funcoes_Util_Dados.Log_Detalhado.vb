@@ -96,11 +96,11 @@ Partial Public Module Funcoes_Util_Dados
         ''' Writes one log entry listing the changed fields (none changed writes nothing).
         ''' Complemento names the record (e.g. " Registro 12").
         ''' </summary>
-        Public Sub Gravar_Log_Detalhado(Modulo As Modulo_Log, Tela As Object, Campos As IEnumerable(Of Classe_Detalhe_Valores_Comparar_Log), Optional Complemento As String = "")
-            Dim Alteracoes = Descrever_Alteracoes(Campos)
+        Public Sub Gravar_Log_Detalhado(Modulo As Modulo_Log, Origem_Acao As Object, Valores_Verificar As IEnumerable(Of Classe_Detalhe_Valores_Comparar_Log), Optional Complemento As String = "")
+            Dim Alteracoes = Descrever_Alteracoes(Valores_Verificar)
             If Alteracoes.Count = 0 Then Exit Sub
 
-            Gravar_Log(Modulo, Tela, Tipo_Log.Alteracao, Nivel_Log.Detalhado,
+            Gravar_Log(Modulo, Origem_Acao, Tipo_Log.Alteracao, Nivel_Log.Detalhado,
                        "Alterou" & Complemento & ": " & String.Join("; ", Alteracoes), 0, 0, Complemento.Trim())
         End Sub
 
