@@ -27,7 +27,7 @@ Partial Public MustInherit Class UC_Movimento_Prod_Serv_Cabecalho
                 ' A line with Ordem 0 and Numero_Linha 0 is new and is added. Any other line is
                 ' edited in place.
                 If Controlador_Movimento.Controlador_Itens.Linha.Linha_Banco_Dados.Ordem = 0 AndAlso Controlador_Movimento.Controlador_Itens.Linha.Linha_Banco_Dados.Numero_Linha = 0 Then
-                    Antes_Adiciona_Prod_Serv(vValidar)
+                    Antes_Adiciona_Prod_Serv(Controlador_Movimento.Controlador_Itens.Linha)
                     Controlador_Movimento.Adiciona_Prod_Serv(vValidar)
                 Else
                     Controlador_Movimento.Edita_Prod_Serv(vValidar)
