@@ -1,0 +1,19 @@
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports S9_Excecao.Excecoes.Validacao
+Imports Xunit
+
+Public Class Sistema_Escritorio_Livro_Ponto_Testes
+
+    <Fact>
+    Public Sub Horarios_Sao_HH_mm_E_Saida_Nao_Antecede_Entrada()
+        Classe_Livro_Ponto.Valida_Horarios(New Livro_Ponto With {.Entrada_Manha = "08:00", .Saida_Manha = "12:00", .Entrada_Tarde = "13:00"})
+
+        Dim Invertido As New Livro_Ponto With {.Entrada_Tarde = "13:30", .Saida_Tarde = "13:00"}
+        Assert.Equal("Saida_Tarde", Assert.Throws(Of Campo_Incorreto)(Sub() Classe_Livro_Ponto.Valida_Horarios(Invertido)).Nome_Campo)
+
+        Dim Invalido As New Livro_Ponto With {.Entrada_Noite = "25:10"}
+        Assert.Equal("Entrada_Noite", Assert.Throws(Of Campo_Incorreto)(Sub() Classe_Livro_Ponto.Valida_Horarios(Invalido)).Nome_Campo)
+    End Sub
+
+End Class
