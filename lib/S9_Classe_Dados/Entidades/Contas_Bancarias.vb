@@ -163,4 +163,134 @@ Public Class Contas_Bancarias
         End Set
     End Property
 
+    ''' <summary>Check digit of the branch (agência).</summary>
+    Private _Digito_Agencia As String
+    Public Property Digito_Agencia As String
+        Get
+            Return _Digito_Agencia
+        End Get
+        Set(value As String)
+            SetProperty(_Digito_Agencia, value)
+        End Set
+    End Property
+
+    ''' <summary>Check digit of the account number.</summary>
+    Private _Digito_Conta As String
+    Public Property Digito_Conta As String
+        Get
+            Return _Digito_Conta
+        End Get
+        Set(value As String)
+            SetProperty(_Digito_Conta, value)
+        End Set
+    End Property
+
+    ''' <summary>Check digit of branch and account together (banks that use one).</summary>
+    Private _Digito_Agencia_Conta As String
+    Public Property Digito_Agencia_Conta As String
+        Get
+            Return _Digito_Agencia_Conta
+        End Get
+        Set(value As String)
+            SetProperty(_Digito_Agencia_Conta, value)
+        End Set
+    End Property
+
+    ''' <summary>The account manager at the bank.</summary>
+    Private _Gerente As String
+    Public Property Gerente As String
+        Get
+            Return _Gerente
+        End Get
+        Set(value As String)
+            SetProperty(_Gerente, value)
+        End Set
+    End Property
+
+    Private _Telefones As String
+    Public Property Telefones As String
+        Get
+            Return _Telefones
+        End Get
+        Set(value As String)
+            SetProperty(_Telefones, value)
+        End Set
+    End Property
+
+    ''' <summary>The overdraft limit of the account.</summary>
+    Private _Limite_Credito As Decimal
+    Public Property Limite_Credito As Decimal
+        Get
+            Return _Limite_Credito
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Limite_Credito, value)
+        End Set
+    End Property
+
+    ''' <summary>The supplier (Cli_For) the bank's charges are payable to.</summary>
+    Private _Ordem_Fornecedor As Integer
+    Public Property Ordem_Fornecedor As Integer
+        Get
+            Return _Ordem_Fornecedor
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Fornecedor, value)
+        End Set
+    End Property
+
+    Private _Inativo As Boolean
+    Public Property Inativo As Boolean
+        Get
+            Return _Inativo
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Inativo, value)
+        End Set
+    End Property
+
+    ''' <summary>Only the employees listed (Contas_Bancarias_Funcionarios) may move the account.</summary>
+    Private _Restringir_Funcionarios As Boolean
+    Public Property Restringir_Funcionarios As Boolean
+        Get
+            Return _Restringir_Funcionarios
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Restringir_Funcionarios, value)
+        End Set
+    End Property
+
+    ''' <summary>The slip layout (bank) the account's slips are printed with.</summary>
+    Private _Layout_Boleto As String
+    Public Property Layout_Boleto As String
+        Get
+            Return _Layout_Boleto
+        End Get
+        Set(value As String)
+            SetProperty(_Layout_Boleto, value)
+        End Set
+    End Property
+
+    ''' <summary>The branch whose data the slips print as the beneficiary.</summary>
+    Private _Ordem_Filial_Boleto As Integer
+    Public Property Ordem_Filial_Boleto As Integer
+        Get
+            Return _Ordem_Filial_Boleto
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Filial_Boleto, value)
+        End Set
+    End Property
+
+    ''' <summary>The plan of accounts (level 3) of the fees of slips settled through a CNAB return file.</summary>
+    Private _Ordem_Plano_Contas3_Cnab As Integer
+    Public Property Ordem_Plano_Contas3_Cnab As Integer
+        Get
+            Return _Ordem_Plano_Contas3_Cnab
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Plano_Contas3_Cnab, value)
+        End Set
+    End Property
+
 End Class

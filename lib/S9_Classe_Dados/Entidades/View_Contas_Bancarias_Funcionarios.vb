@@ -26,4 +26,34 @@ Public Class View_Contas_Bancarias_Funcionarios
         End Set
     End Property
 
+    Private _Ordem_Conta_Bancaria As Integer
+    Public Property Ordem_Conta_Bancaria As Integer
+        Get
+            Return _Ordem_Conta_Bancaria
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Conta_Bancaria, value)
+        End Set
+    End Property
+
+    Private _Ordem_Funcionario As Integer
+    Public Property Ordem_Funcionario As Integer
+        Get
+            Return _Ordem_Funcionario
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Funcionario, value)
+        End Set
+    End Property
+
+    Private _Nome_Funcionario As String
+    Public Property Nome_Funcionario As String
+        Get
+            Return _Nome_Funcionario
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Funcionario, value)
+        End Set
+    End Property
+
 End Class

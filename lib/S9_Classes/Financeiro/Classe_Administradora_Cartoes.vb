@@ -30,6 +30,11 @@ Public Class Classe_Administradora_Cartoes
         Return Controlador_Filtro.Aplicar(Consulta, Contexto)
     End Function
 
+    ''' <summary>The name of another administrator with the code Codigo, or "" when no other one has it.</summary>
+    Public Shadows Function Busca_Codigo_Repetido(Codigo As Object) As String
+        Return Nome_Codigo_Repetido(Codigo)
+    End Function
+
     ''' <summary>
     ''' Tells the bound buttons of the branch ranges (add, edit, copy, remove) to read their state again, after the
     ''' ranges or the permissions changed.

@@ -100,6 +100,15 @@ Public MustInherit Class Classe_Financeiro_Cadastro_Base(Of T As {Class, New})
         Return Outra_Linha("Codigo", CStr(Codigo).Trim()) IsNot Nothing
     End Function
 
+    ''' <summary>The name of a row other than the current one with the code Codigo, or "" when no other row has it.</summary>
+    Protected Function Nome_Codigo_Repetido(Codigo As Object) As String
+        If Codigo Is Nothing OrElse CStr(Codigo).Trim() = "" Then Return ""
+        Dim Outra = Outra_Linha("Codigo", CStr(Codigo).Trim())
+        If Outra Is Nothing Then Return ""
+        Dim Nome = CStr(If(Valor_Campo(Outra, "Nome"), "")).Trim()
+        Return If(Nome = "", CStr(Codigo).Trim(), Nome)
+    End Function
+
     ''' <summary>As Busca_Codigo_Repitido.</summary>
     Public Function Busca_Codigo_Repetido(Codigo As Object) As Boolean
         Return Busca_Codigo_Repitido(Codigo)

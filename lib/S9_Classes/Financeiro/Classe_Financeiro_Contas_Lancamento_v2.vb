@@ -304,6 +304,17 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
         End Get
     End Property
 
+    ''' <summary>
+    ''' The account whose settlement in the register covers the account Ordem_Conta: for an installment grouped by a
+    ''' renegotiation, the grouping account (Ordem_Renegociado_Agrupado); else the account itself.
+    ''' </summary>
+    Public Function Retorna_Parcela_Filha(Ordem_Conta As Integer) As Integer
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Agrupadora = Contexto.Set(Of Financeiro_Contas)().Where(Function(C) C.Ordem = Ordem_Conta).Select(Function(C) C.Ordem_Renegociado_Agrupado).FirstOrDefault()
+            Return If(Agrupadora <> 0, Agrupadora, Ordem_Conta)
+        End Using
+    End Function
+
     ''' <summary>How many accounts were made from the account Ordem_Conta (the installments it became).</summary>
     Public Function Retorna_Todas_Parcelas_Filhas(Ordem_Conta As Integer) As Integer
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)

@@ -203,6 +203,35 @@ Public Class Classe_Financeiro_Recibos
         Envia_Propriedade_Alterada("Campos_Disponiveis")
     End Sub
 
+    ''' <summary>The line of text of a receipt, as its standard layout prints it.</summary>
+    Public Class Linha_Impressa
+        Public Property Texto As String
+    End Class
+
+    ''' <summary>
+    ''' The standard layout of the current receipt: number, value, whom it is from (name, CPF/CNPJ, address), every
+    ''' line of its text as a row, the city and date, and the employee responsible.
+    ''' </summary>
+    Public Function Modelo_Relatorio_Padrao() As Modelo_Relatorio
+        Guardar_Pagina()
+        Dim Cultura = CultureInfo.GetCultureInfo("pt-BR")
+        Dim Modelo As New Modelo_Relatorio("Recibo" & If(Linha.Ordem <> 0, " Nº " & Linha.Ordem, ""))
+        Modelo.Coluna("Texto", "Referente a")
+        Modelo.Filtro("Valor", Linha.Valor.ToString("C", Cultura))
+        Modelo.Filtro(If(Tipo_Empresa_Fornecedor, "Pagamos a", "Recebemos de"), Linha.Nome_Cli_For)
+        Modelo.Filtro("CPF/CNPJ", Linha.CNPJ_CPF)
+        Modelo.Filtro("Endereço", Linha.Endereco)
+        Modelo.Filtro("Local e data", (If(Linha.Cidade, "").Trim() & If(Linha.Data_Recibo.HasValue, ", " & Linha.Data_Recibo.Value.ToString("dd/MM/yyyy"), "")).Trim(" "c, ","c))
+        Modelo.Filtro("Responsável", Linha.Nome_Responsavel)
+        Modelo.DataSource = _Linhas.Where(Function(T) Not String.IsNullOrWhiteSpace(T)).Select(Function(T) New Linha_Impressa With {.Texto = T}).ToList()
+        Return Modelo
+    End Function
+
+    ''' <summary>Opens the current receipt in its standard layout (Modelo_Relatorio_Padrao) for preview and printing.</summary>
+    Public Sub Abrir_Relatorio_Padrao()
+        Relatorio.Abrir1(Modelo_Relatorio_Padrao(), Titulo_Janela:="Recibo")
+    End Sub
+
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
         Return Filtro.Aplicar(Contexto_Pesquisa.Set(Of Recibos)()).OrderByDescending(Function(R) R.Ordem)
     End Function

@@ -58,7 +58,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2
     End Sub
 
     ''' <summary>True when the kind of card of Tipo_Conta is not allowed here.</summary>
-    Public ReadOnly Property Cartao_Atual_Bloqueado As Boolean
+    Private ReadOnly Property Tipo_Cartao_Nao_Aceito As Boolean
         Get
             Select Case Tipo_Conta
                 Case Tipos_Conta.Cart_o_de_Cr_dito : Return Not Permite_Cartao_Credito
@@ -69,6 +69,17 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2
         End Get
     End Property
 
+    ''' <summary>Raised by Adicionar_Cartao(True) when the card chosen is blocked in the branch for that many installments.</summary>
+    Public Event Cartao_Atual_Bloqueado()
+
+    ''' <summary>The card chosen has a range of the branch for Quantidade_Parcelas installments, and every such range is blocked.</summary>
+    Private Function Bloqueado_Na_Filial() As Boolean
+        If Faixas_Cartao Is Nothing Then Return False
+        Dim Da_Filial = Faixas_Cartao.Where(Function(C) C.Ordem_Filial = Ordem_Filial AndAlso Not C.Inativa AndAlso
+                                                        C.Parcela_Minima <= Quantidade_Parcelas AndAlso Quantidade_Parcelas <= C.Parcela_Maxima).ToList()
+        Return Da_Filial.Count > 0 AndAlso Da_Filial.All(Function(C) C.Bloqueado)
+    End Function
+
     ''' <summary>
     ''' Adds the slips typed: Valor in Quantidade_Parcelas installments (one for debit cards). With branch ranges,
     ''' the range of Ordem_Filial holding that many installments gives each its fee (Taxa_Adm % of it plus
@@ -76,12 +87,17 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2
     ''' more each); without ranges they fall due monthly from a month after Data_Inicial. Raises
     ''' Campo_Obrigatorio_Branco for a missing value or card, Valor_Fora_Limites past Cartoes_Maxima_Parcelas,
     ''' Campo_Incorreto when the kind of card is not allowed or no range of the branch holds that many installments.
+    ''' With Avisar_Bloqueio, a card blocked in the branch adds nothing and raises Cartao_Atual_Bloqueado instead.
     ''' </summary>
-    Public Sub Adicionar_Cartao()
+    Public Sub Adicionar_Cartao(Optional Avisar_Bloqueio As Boolean = False)
         If Tipo_Conta = Tipos_Conta.Cart_o_de_D_bito Then Quantidade_Parcelas = 1
         Validar_Parcelas(If(Configuracoes Is Nothing, Cartoes_Maxima_Parcelas, Math.Min(Cartoes_Maxima_Parcelas, Configuracoes.Cartoes_Maxima_Parcelas)))
         If Detalhe_Cartao.Valor_Salvar Is Nothing OrElse Val(Detalhe_Cartao.Valor_Salvar) = 0 Then Throw New Campo_Obrigatorio_Branco("Cartão")
-        If Cartao_Atual_Bloqueado Then Throw New Campo_Incorreto("Cartão", "Este tipo de cartão não é aceito aqui.")
+        If Tipo_Cartao_Nao_Aceito Then Throw New Campo_Incorreto("Cartão", "Este tipo de cartão não é aceito aqui.")
+        If Avisar_Bloqueio AndAlso Bloqueado_Na_Filial() Then
+            RaiseEvent Cartao_Atual_Bloqueado()
+            Exit Sub
+        End If
         If Tipo_RecPag = Pagar_Receber.Receber Then Verificar_Permissoes(Tipo_Conta)
 
         Dim Faixa As Administradoras_Cartao_Filial_Conta = Nothing

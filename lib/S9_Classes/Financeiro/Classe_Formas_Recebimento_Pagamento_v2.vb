@@ -98,7 +98,10 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
         Controlador_Cartoes.Configuracoes = Configuracoes
         Controlador_Parcelamento.Configuracoes = Configuracoes
         For Each Lista In {Controlador_Cheques.Lista_Formas_Contas, Controlador_Cartoes.Lista_Formas_Contas, Controlador_Parcelamento.Lista_Formas_Contas}
-            AddHandler Lista.CollectionChanged, Sub() Avisar_Totais()
+            AddHandler Lista.CollectionChanged, Sub()
+                                                    Ocorreu_Alteracao = True
+                                                    Avisar_Totais()
+                                                End Sub
         Next
         AddHandler Lista_Cheques_Cliente.CollectionChanged, Sub() Avisar_Totais()
         AddHandler Lista_Lancamentos_Nao_Identificados.CollectionChanged, Sub() Avisar_Totais()
@@ -115,7 +118,71 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
             Detalhe_Cli_For.Valor_Salvar = Ordem_Cli_For
             Detalhe_Cli_For.Desabilita_Buscas = False
         End If
+        _Ocorreu_Alteracao = False
     End Sub
+
+#Region "Movimento"
+    ''' <summary>The settlement belongs to a return (of a sale or of goods bought).</summary>
+    Public Property Gerando_Devolucao As Boolean
+    ''' <summary>The price table of the movement's items, when they all have one (installments may be divided by it).</summary>
+    Public Property Ordem_Tabela_Preco As Integer
+    ''' <summary>The items of the movement settled, and the tax substitution ICMS and accessory expenses of its exit.</summary>
+    Public Property Lista_Itens_Movimento As List(Of View_Movimento_Prod_Serv)
+    Public Property ICMS_Substituicao_Referente_Saida As Decimal
+    Public Property Despesa_Acessoria_Referente_Saida As Decimal
+    ''' <summary>The customer has accounts overdue (the screen that found them says so).</summary>
+    Public Property Cliente_Com_Conta_Em_Atraso As Boolean
+    ''' <summary>The entity the change is donated to (Linha.Ordem_Entidade_Beneficiaria_Troco), a registered customer/supplier.</summary>
+    Public ReadOnly Property Detalhe_Entidade_Beneficiaria As New Detalhes_Sub_Tabela(Of Cli_For, Financeiro_Formas_Recebimento_Pagamento_v2)(Conexao, "Codigo", "Nome", "Ordem")
+
+    Private _Ocorreu_Alteracao As Boolean
+
+    ''' <summary>The forms of payment were changed since the settlement was read or written.</summary>
+    Public Property Ocorreu_Alteracao As Boolean
+        Get
+            Return _Ocorreu_Alteracao
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Ocorreu_Alteracao, value)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Whose credit Saldo_Credito_Cli_For is: the company's credit with the supplier (True) or the customer's credit
+    ''' with the company (False).
+    ''' </summary>
+    Public Property Credito_Empresa_Com_Fornecedor As Boolean
+    ''' <summary>The open credit of the customer/supplier of the settlement (read by Carrega_Informacoes_Credito_Cli_For).</summary>
+    Public Property Saldo_Credito_Cli_For As Decimal
+
+    ''' <summary>Sets whose credit the settlement may use (Credito_Empresa_Com_Fornecedor) and forgets the balance read before.</summary>
+    Public Sub Instanciar_Controlador_Credito(Credito_Empresa_Com_Fornecedor As Boolean)
+        Me.Credito_Empresa_Com_Fornecedor = Credito_Empresa_Com_Fornecedor
+        Saldo_Credito_Cli_For = 0
+        Envia_Propriedade_Alterada("Saldo_Credito_Cli_For")
+    End Sub
+
+    ''' <summary>
+    ''' Reads the open credit of the customer/supplier chosen (Detalhe_Cli_For): the open accounts its credit entries
+    ''' made (View_Financeiro_Credito), payable by the company for a customer's credit, receivable for the company's
+    ''' credit with a supplier, less what was used of them.
+    ''' </summary>
+    Public Sub Carrega_Informacoes_Credito_Cli_For()
+        Dim Cli_For = If(Detalhe_Cli_For.Valor_Salvar Is Nothing OrElse Not IsNumeric(Detalhe_Cli_For.Valor_Salvar), 0, CInt(Detalhe_Cli_For.Valor_Salvar))
+        Saldo_Credito_Cli_For = 0
+        If Cli_For <> 0 Then
+            Dim Tipo = Classe_Financeiro_Contas_Filtros_v2.Codigo(If(Credito_Empresa_Com_Fornecedor, Pagar_Receber.Receber, Pagar_Receber.Pagar))
+            Dim Aberto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
+            Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+                Saldo_Credito_Cli_For = If((From V In Contexto.Set(Of View_Financeiro_Credito)()
+                                            Join C In Contexto.Set(Of Financeiro_Contas)() On V.Ordem_Financeiro_Contas Equals C.Ordem
+                                            Where V.Ordem_Cli_For = Cli_For AndAlso C.Situacao = Aberto AndAlso C.Pagar_Receber = Tipo
+                                            Select CType(C.Valor_Total - C.Valor_Pago, Decimal?)).Sum(), 0D)
+            End Using
+        End If
+        Envia_Propriedade_Alterada("Saldo_Credito_Cli_For")
+    End Sub
+#End Region
 
 #Region "Contas"
     Public Property Lista_Informacoes_Contas As ObservableCollection(Of Informacoes_Contas_Recebimento_Pagamento)
@@ -190,6 +257,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     End Property
 
     Private Sub Linha_Alterada() Handles _Linha.PropertyChanged
+        Ocorreu_Alteracao = True
         Avisar_Totais()
     End Sub
 
@@ -552,6 +620,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
             Next
             Contexto.SaveChanges()
         End Using
+        Ocorreu_Alteracao = False
     End Sub
 
     ''' <summary>
@@ -586,6 +655,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
                 End If
             Next
         End Using
+        _Ocorreu_Alteracao = False
         Envia_Propriedade_Alterada("")
         Return True
     End Function

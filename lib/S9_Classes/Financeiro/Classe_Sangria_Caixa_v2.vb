@@ -126,7 +126,14 @@ Public Class Classe_Sangria_Caixa_v2
         If Ordem_Funcionario_Sangria = 0 AndAlso Not New Permissoes("Tela_Mov_Caixa", Usuario, "FIN_MOVIMENTO_CAIXA_SANGRIA").Valor_Boolean("FIN_MOVIMENTO_CAIXA_SANGRIA") Then
             Throw New Funcionario_Acao_Nao_Permitada("Sangria", "O funcionário não tem permissão para fazer a sangria do caixa. Peça a liberação a quem tenha.")
         End If
-        Dim Destino = If(Controlador_Caixa.Linha Is Nothing, 0, Controlador_Caixa.Linha.Ordem_Caixa_Sangria)
+        Transferir(If(Controlador_Caixa.Linha Is Nothing, 0, Controlador_Caixa.Linha.Ordem_Caixa_Sangria), Usuario)
+    End Sub
+
+    ''' <summary>
+    ''' Moves what is taken (Valor_Retirar of the money; the slips, cheques and vouchers asked for) to the register
+    ''' Destino, written as a withdrawal (Caixas_Sangria) by the employee Usuario.
+    ''' </summary>
+    Public Sub Transferir(Destino As Integer, Usuario As Integer)
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Tipos As New List(Of String)
             If Retirar_Cartoes Then Tipos.AddRange(Tipos_Cartao)
