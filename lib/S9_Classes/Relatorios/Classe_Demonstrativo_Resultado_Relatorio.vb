@@ -233,7 +233,7 @@ Public Class Classe_Demonstrativo_Resultado_Relatorio
     End Function
 
     ''' <summary>Reads the statement (a block per month with Bloco "Mensal"); Terminou_Pesquisas follows.</summary>
-    Public Sub Pesquisar_Resultados()
+    Public Overridable Sub Pesquisar_Resultados()
         Dim Inicio = Primeiro_Dia(DataI.Value), Fim = Primeiro_Dia(DataF.Value).AddMonths(1)
         Dim Lidas As New List(Of Linha_Demonstrativo_Resultado)
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
@@ -248,6 +248,10 @@ Public Class Classe_Demonstrativo_Resultado_Relatorio
             End If
         End Using
         Linhas = Lidas
+        Avisar_Fim_Pesquisas()
+    End Sub
+
+    Protected Sub Avisar_Fim_Pesquisas()
         RaiseEvent Terminou_Pesquisas()
     End Sub
 
