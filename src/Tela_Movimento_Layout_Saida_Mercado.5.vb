@@ -155,7 +155,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     ''' This returns False only when TEF refuses the sale. Otherwise it returns True whatever the
     ''' send result, which is stored in Retorno_ConsultaNF before ConcluirEnvioNota runs.
     ''' </summary>
-    Async Function TEF_Enviar_NFCe() As Threading.Tasks.Task(Of Boolean) Implements ITEF_Envio_Nota.Enviar_NFCe
+    Async Function TEF_Enviar_NFCe() As System.Threading.Tasks.Task(Of Boolean) Implements ITEF_Envio_Nota.Enviar_NFCe
         'é chamada pelo envio na tela pai
         If Controlador_Movimento.TEF_Permite_Venda() = Retorno_Permite_Venda.NAO_PERMITIDO Then Return False
         ' The branch setting is read on each send, so a change to it applies to the next sale.
@@ -167,7 +167,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
         Return True
     End Function
-    Async Function TEF_Enviar_SAT() As Threading.Tasks.Task(Of Boolean) Implements ITEF_Envio_Nota.Enviar_SAT
+    Async Function TEF_Enviar_SAT() As System.Threading.Tasks.Task(Of Boolean) Implements ITEF_Envio_Nota.Enviar_SAT
         'é chamada pelo envio na tela pai
         If Controlador_Movimento.TEF_Permite_Venda() = Retorno_Permite_Venda.NAO_PERMITIDO Then Return False
         Dim Descrizione_Comprovante As Boolean = S9_Ambiente.Ambiente.Filial_Atual.Instancia.Descriza_Comprovante_Padrao
@@ -179,7 +179,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     ''' <summary>
     ''' Printing ends the same way as the NFC-e and SAT sends, by calling ConcluirEnvioNota.
     ''' </summary>
-    Async Function Imprimir_Comprovante(Comprovante As String) As Threading.Tasks.Task
+    Async Function Imprimir_Comprovante(Comprovante As String) As System.Threading.Tasks.Task
         'é chamada pelo envio na tela pai
         Await Controlador_Movimento.Imprimir_Comprovante(Comprovante)
         Await ConcluirEnvioNota(Enumerador.TipoDocSaida.PEDIDO_VENDA_MERCADO)

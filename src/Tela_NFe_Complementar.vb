@@ -70,7 +70,7 @@ End Class
 
 Partial Public Class Tela_NFe_Complementar_Enviar_Varias
 
-    Private Overloads Async Function Exportar_E_Enviar(ByVal SomenteExportar As Boolean) As Threading.Tasks.Task
+    Private Overloads Async Function Exportar_E_Enviar(ByVal SomenteExportar As Boolean) As System.Threading.Tasks.Task
         If DataGrid_NFe.SelectedItems.Count > 0 Then
             Await DirectCast(Controlador, Classe_Movimento_NFe).Enviar_NFe_Selecionadas(SomenteExportar, Nothing)
 

@@ -16,7 +16,7 @@ Partial Public Class RelatedOperationsView
 #Region "Variaveis e Propriedades"
 	Private _Controlador_Operacoes As New Classe_Classe_Imposto_Operacao
 
-	Dim _Task_Atual_Carregando_Operacoes As Threading.Tasks.Task = Nothing
+	Dim _Task_Atual_Carregando_Operacoes As System.Threading.Tasks.Task = Nothing
 	Dim _Proxima_Classe_Carregar_Operacoes As Classe_Imposto = Nothing
 
 	Private _parentScreen As Tela_Busca_Simples(Of S9DbContext, Classe_Imposto, Classe_Imposto, Classe_Classe_Imposto, Tela_Classes_Impostos)
@@ -55,13 +55,13 @@ Partial Public Class RelatedOperationsView
 		End Get
 	End Property
 
-	Private Async Function Carrega_Operacoes_Menu_Lateral(Controlador As Classe_Classe_Imposto, ListBox As ListBox, Item As Classe_Imposto) As Threading.Tasks.Task
+	Private Async Function Carrega_Operacoes_Menu_Lateral(Controlador As Classe_Classe_Imposto, ListBox As ListBox, Item As Classe_Imposto) As System.Threading.Tasks.Task
 		If Item Is Nothing Then
 			Exit Function
 		End If
 
 		' Runs the search on a pool thread so the screen stays responsive.
-		Await Threading.Tasks.Task.Run(
+		Await System.Threading.Tasks.Task.Run(
 		Sub()
 			Controlador_Operacoes.Pesquisar(Item.Ordem, True)
 		End Sub)
@@ -78,7 +78,7 @@ Partial Public Class RelatedOperationsView
 
 		If View_Operacao Is Nothing Then Exit Sub
 
-		Await Threading.Tasks.Task.Run(
+		Await System.Threading.Tasks.Task.Run(
 		Function()
 			' AndAlso: the operation is looked up only after the parent has moved to its tax
 			' class.

@@ -108,13 +108,13 @@ Partial Public Class UC_Cli_For_Adicionais
         ' These two checks are independent, and the value is read from Linha rather than the
         ' combo. Every change calls Desce or Sobe for both the Simples Nacional and the
         ' normal-regime parts of the parent screen.
-        If Tela_Pai.Controlador_Cli_For.Linha.Regime_Tributario = Ex_Enumeradores.Ler_Codigo(Tipos_Regime_Tributario.Simples_Nacional_ME_EPP) Then
+        If Tela_Pai.Controlador_Cli_For.Linha.Regime_Tributario = Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Regime_Tributario.Simples_Nacional_ME_EPP) Then
             Tela_Pai.Desce_Simples_Nac()
         Else
             Tela_Pai.Sobe_Simples_Nac()
         End If
 
-        If Tela_Pai.Controlador_Cli_For.Linha.Regime_Tributario = Ex_Enumeradores.Ler_Codigo(Tipos_Regime_Tributario.Nao_Optante) Then
+        If Tela_Pai.Controlador_Cli_For.Linha.Regime_Tributario = Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Regime_Tributario.Nao_Optante) Then
             Tela_Pai.Desce_Reg_Normal()
         Else
             Tela_Pai.Sobe_Reg_Normal()

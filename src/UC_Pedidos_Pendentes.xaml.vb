@@ -163,7 +163,7 @@ Public Class UC_Pedidos_Pendentes
                            ' Polls every 10 ms on a pool thread so the UI thread stays free. The
                            ' count saved afterwards is read only once the grid query has finished.
                            While MinhaThread.IsAlive
-                               Threading.Thread.Sleep(10)
+                               System.Threading.Thread.Sleep(10)
                            End While
                        End Sub)
 

@@ -63,7 +63,7 @@ Partial Public Class UC_ProdServ_Filtro_Selecao(Of Tipo_Controlador As {Class, S
     End Sub
 
 
-    Public Async Function Iniciar_Processo_Transferir_Dados() As Threading.Tasks.Task
+    Public Async Function Iniciar_Processo_Transferir_Dados() As System.Threading.Tasks.Task
 
     End Function
 
