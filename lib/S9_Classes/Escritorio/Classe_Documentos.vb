@@ -61,6 +61,14 @@ Public Class Classe_Documentos
             Dim Area = Filtro.Ordem_Area
             Consulta = Consulta.Where(Function(D) D.Ordem_Area = Area)
         End If
+        If Filtro.Ordem_Funcionario <> 0 Then
+            Dim Funcionario = Filtro.Ordem_Funcionario
+            Consulta = Consulta.Where(Function(D) D.Ordem_Funcionario = Funcionario)
+        End If
+        If Filtro.Tipo_Vencidas Then
+            Dim Hoje = Date.Today
+            Consulta = Consulta.Where(Function(D) D.Data_Alterar < Hoje)
+        End If
         Dim Tipos = Filtro.Tipos_Marcados()
         If Tipos.Count > 0 Then Consulta = Consulta.Where(Function(D) Tipos.Contains(D.Tipo))
         Return Consulta.OrderBy(Function(D) D.Titulo)

@@ -114,6 +114,36 @@ Public Class Classe_Documentos_Filtros
         End Set
     End Property
 
+    ''' <summary>The employee whose documents are listed (none: every employee's).</summary>
+    Public ReadOnly Property Detalhe_Funcionario As New Detalhes_Sub_Tabela(Of Funcionarios)(S9DbContext.Conexao, "Codigo", "Apelido", "Ordem")
+
+    Public ReadOnly Property Ordem_Funcionario As Integer
+        Get
+            Return CInt(Val(If(Detalhe_Funcionario.Valor_Salvar, 0)))
+        End Get
+    End Property
+
+    Private _Tipo_Vencidas As Boolean
+    ''' <summary>Only the documents whose review date (Data_Alterar) has passed; otherwise all (Tipo_Todas).</summary>
+    Public Property Tipo_Vencidas As Boolean
+        Get
+            Return _Tipo_Vencidas
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Tipo_Vencidas, value)
+            Envia_Propriedade_Alterada("Tipo_Todas")
+        End Set
+    End Property
+
+    Public Property Tipo_Todas As Boolean
+        Get
+            Return Not _Tipo_Vencidas
+        End Get
+        Set(value As Boolean)
+            Tipo_Vencidas = Not value
+        End Set
+    End Property
+
     ''' <summary>The kinds of document marked (none: all).</summary>
     Public Function Tipos_Marcados() As List(Of String)
         Return Tipos.Where(Function(T) Marcado(T)).ToList()
