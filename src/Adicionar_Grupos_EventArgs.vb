@@ -8,6 +8,9 @@ Public Class Adicionar_Grupos_EventArgs
     ''' The constructor leaves this unset, so it stays Nothing unless assigned afterwards.
     ''' </summary>
     Public Property Objeto_Foco As Control
+    Public Property Cancelar_Task As Boolean
+    Public Property Voltar_Apos_Task As Boolean
+    Public Property Voltar_Apos_Cancelar_Task As Boolean
     Public Sub New(ByVal Lista_Grupos As ObservableCollection(Of Grupos_Funcionarios_Detalhe))
         Me.Lista_Grupos = Lista_Grupos
     End Sub

@@ -761,7 +761,7 @@ Public Class Tela_Parametros_Filial
         Return True
     End Function
 
-    <Diagnostics.DebuggerStepThrough()>
+    <System.Diagnostics.DebuggerStepThrough()>
     Public Async Sub Editar(ByVal Valor_Localizar As Object, Optional ByVal Volta_Primeira_Aba As Boolean = True, Optional ByVal Procura_Codigo As Object = 0, Optional ByVal Usar_Ordem As Boolean = False) Implements ITela_Edicao_Local.Editar
         Await Task.Factory.StartNew(Sub()
                                         ' Acha1 runs on a pool thread. The not-found handling is

@@ -17,7 +17,6 @@ Public Class UC_Parametros_Filial_Adicionais
     Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
 
     Private WithEvents _Dialogo_Trocar_Computador As Dialogo
-    Shared Janela_Ajuda_Data_Shop_9 As Ajuda_Data_Shop9
     Dim Popup_Ajuda_Atualizacoes As Ajuda_Atualizacoes
 
     ReadOnly Property Tela_Pai As Tela_Parametros_Filial

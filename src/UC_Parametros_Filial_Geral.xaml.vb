@@ -10,7 +10,6 @@ Partial Public Class UC_Parametros_Filial_Geral
 
 #Region "Ajuda_Data_Shop_9_Para_Pc_Planilhas_E_Outros"
 
-    Private Shared Janela_Ajuda_Data_Shop_9 As Ajuda_Data_Shop9
 
 #End Region
 
@@ -157,7 +156,7 @@ Partial Public Class UC_Parametros_Filial_Geral
         End If
     End Sub
 
-    Private Sub Gravar_Log_Mais_Detalhado_Before_Checked(ByVal e As JaltaRioControls.Before_Check_UnCheckedEventArgs) Handles Gravar_Log_Mais_Detalhado.Before_Checked
+    Private Sub Gravar_Log_Mais_Detalhado_Before_Checked(ByVal sender As Object, ByVal e As JaltaRioControls.Before_Check_UnCheckedEventArgs) Handles Gravar_Log_Mais_Detalhado.Before_Checked
 
         ' This dialog is modal, so its answer can cancel the check before it happens, unlike the
         ' dialogs above.

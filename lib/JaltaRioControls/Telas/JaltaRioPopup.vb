@@ -317,4 +317,19 @@ Public Class JaltaRioPopup
 
 #End Region
 
+    ''' <summary>The body of the popup given as a template (help texts written as a style's Template): shown as its content.</summary>
+    Public Shared ReadOnly TemplateProperty As DependencyProperty = DependencyProperty.Register("Template", GetType(ControlTemplate), GetType(JaltaRioPopup), New PropertyMetadata(Nothing, AddressOf Template_Alterado))
+    Public Property Template As ControlTemplate
+        Get
+            Return CType(GetValue(TemplateProperty), ControlTemplate)
+        End Get
+        Set(value As ControlTemplate)
+            SetValue(TemplateProperty, value)
+        End Set
+    End Property
+
+    Private Shared Sub Template_Alterado(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        DirectCast(d, JaltaRioPopup).Content = If(e.NewValue Is Nothing, Nothing, New Control With {.Template = CType(e.NewValue, ControlTemplate)})
+    End Sub
+
 End Class

@@ -231,4 +231,324 @@ Public Class Filiais
         End Set
     End Property
 
+    Private _Bloqueado As Boolean
+    Public Property Bloqueado As Boolean
+        Get
+            Return _Bloqueado
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Bloqueado, value)
+        End Set
+    End Property
+
+    Private _Exibe_Liberacao_Data_Anterior As Boolean
+    Public Property Exibe_Liberacao_Data_Anterior As Boolean
+        Get
+            Return _Exibe_Liberacao_Data_Anterior
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Exibe_Liberacao_Data_Anterior, value)
+        End Set
+    End Property
+
+    Private _Nao_Avisar_Saidas_Abertas_Ao_Sair As Boolean
+    Public Property Nao_Avisar_Saidas_Abertas_Ao_Sair As Boolean
+        Get
+            Return _Nao_Avisar_Saidas_Abertas_Ao_Sair
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Nao_Avisar_Saidas_Abertas_Ao_Sair, value)
+        End Set
+    End Property
+
+    Private _Verificar_Conexao_Internet As Boolean
+    Public Property Verificar_Conexao_Internet As Boolean
+        Get
+            Return _Verificar_Conexao_Internet
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Verificar_Conexao_Internet, value)
+        End Set
+    End Property
+
+    Private _Nao_Gravar_Log As Boolean
+    Public Property Nao_Gravar_Log As Boolean
+        Get
+            Return _Nao_Gravar_Log
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Nao_Gravar_Log, value)
+        End Set
+    End Property
+
+    Private _Gravar_Log As Boolean
+    Public Property Gravar_Log As Boolean
+        Get
+            Return _Gravar_Log
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Gravar_Log, value)
+        End Set
+    End Property
+
+    Private _Gravar_Log_Mais_Detalhado As Boolean
+    Public Property Gravar_Log_Mais_Detalhado As Boolean
+        Get
+            Return _Gravar_Log_Mais_Detalhado
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Gravar_Log_Mais_Detalhado, value)
+        End Set
+    End Property
+
+    Private _Somente_Dias_Abertos As Boolean
+    Public Property Somente_Dias_Abertos As Boolean
+        Get
+            Return _Somente_Dias_Abertos
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Somente_Dias_Abertos, value)
+        End Set
+    End Property
+
+    Private _Apenas_Permite_Entrar_Data_Servidor As Boolean
+    Public Property Apenas_Permite_Entrar_Data_Servidor As Boolean
+        Get
+            Return _Apenas_Permite_Entrar_Data_Servidor
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Apenas_Permite_Entrar_Data_Servidor, value)
+        End Set
+    End Property
+
+    Private _Gravar_Custo_Medio_Estoque_Todas_Filiais As Boolean
+    Public Property Gravar_Custo_Medio_Estoque_Todas_Filiais As Boolean
+        Get
+            Return _Gravar_Custo_Medio_Estoque_Todas_Filiais
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Gravar_Custo_Medio_Estoque_Todas_Filiais, value)
+        End Set
+    End Property
+
+    Private _Busca_Cidade_SetaBaixo As Boolean
+    Public Property Busca_Cidade_SetaBaixo As Boolean
+        Get
+            Return _Busca_Cidade_SetaBaixo
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Busca_Cidade_SetaBaixo, value)
+        End Set
+    End Property
+
+    Private _Financeiro_Credito_Cliente As Boolean
+    Public Property Financeiro_Credito_Cliente As Boolean
+        Get
+            Return _Financeiro_Credito_Cliente
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Financeiro_Credito_Cliente, value)
+        End Set
+    End Property
+
+    Private _Financeiro_Nao_Gerar_Conta_Saidas As Boolean
+    Public Property Financeiro_Nao_Gerar_Conta_Saidas As Boolean
+        Get
+            Return _Financeiro_Nao_Gerar_Conta_Saidas
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Financeiro_Nao_Gerar_Conta_Saidas, value)
+        End Set
+    End Property
+
+    Private _Ordem_Custo As Integer
+    Public Property Ordem_Custo As Integer
+        Get
+            Return _Ordem_Custo
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Custo, value)
+        End Set
+    End Property
+
+    Private _Ordem_Custo_Medio As Integer
+    Public Property Ordem_Custo_Medio As Integer
+        Get
+            Return _Ordem_Custo_Medio
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Custo_Medio, value)
+        End Set
+    End Property
+
+    Private _Financeiro_Qtde_Dias_Cheque As Integer
+    Public Property Financeiro_Qtde_Dias_Cheque As Integer
+        Get
+            Return _Financeiro_Qtde_Dias_Cheque
+        End Get
+        Set(value As Integer)
+            SetProperty(_Financeiro_Qtde_Dias_Cheque, value)
+        End Set
+    End Property
+
+    Private _Financeiro_Desconto As Decimal
+    Public Property Financeiro_Desconto As Decimal
+        Get
+            Return _Financeiro_Desconto
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Financeiro_Desconto, value)
+        End Set
+    End Property
+
+    Private _Ordem_Operacao_Estadual As Integer
+    Public Property Ordem_Operacao_Estadual As Integer
+        Get
+            Return _Ordem_Operacao_Estadual
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Operacao_Estadual, value)
+        End Set
+    End Property
+
+    Private _Ordem_Funcionario_Compra As Integer
+    Public Property Ordem_Funcionario_Compra As Integer
+        Get
+            Return _Ordem_Funcionario_Compra
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Funcionario_Compra, value)
+        End Set
+    End Property
+
+    Private _Nome_Computador_Atualizacao_Automatica As String = ""
+    Public Property Nome_Computador_Atualizacao_Automatica As String
+        Get
+            Return _Nome_Computador_Atualizacao_Automatica
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Computador_Atualizacao_Automatica, value)
+        End Set
+    End Property
+
+    Private _Endereco As String = ""
+    Public Property Endereco As String
+        Get
+            Return _Endereco
+        End Get
+        Set(value As String)
+            SetProperty(_Endereco, value)
+        End Set
+    End Property
+
+    Private _Bairro As String = ""
+    Public Property Bairro As String
+        Get
+            Return _Bairro
+        End Get
+        Set(value As String)
+            SetProperty(_Bairro, value)
+        End Set
+    End Property
+
+    Private _CEP As String = ""
+    Public Property CEP As String
+        Get
+            Return _CEP
+        End Get
+        Set(value As String)
+            SetProperty(_CEP, value)
+        End Set
+    End Property
+
+    Private _Contabilista_Endereco As String = ""
+    Public Property Contabilista_Endereco As String
+        Get
+            Return _Contabilista_Endereco
+        End Get
+        Set(value As String)
+            SetProperty(_Contabilista_Endereco, value)
+        End Set
+    End Property
+
+    Private _Contabilista_Bairro As String = ""
+    Public Property Contabilista_Bairro As String
+        Get
+            Return _Contabilista_Bairro
+        End Get
+        Set(value As String)
+            SetProperty(_Contabilista_Bairro, value)
+        End Set
+    End Property
+
+    Private _Contabilista_CEP As String = ""
+    Public Property Contabilista_CEP As String
+        Get
+            Return _Contabilista_CEP
+        End Get
+        Set(value As String)
+            SetProperty(_Contabilista_CEP, value)
+        End Set
+    End Property
+
+    Private _Contabilista_CEP_Caixa_Postal As String = ""
+    Public Property Contabilista_CEP_Caixa_Postal As String
+        Get
+            Return _Contabilista_CEP_Caixa_Postal
+        End Get
+        Set(value As String)
+            SetProperty(_Contabilista_CEP_Caixa_Postal, value)
+        End Set
+    End Property
+
+    Private _Contabilista_Cod_IBGE_Cidade As String = ""
+    Public Property Contabilista_Cod_IBGE_Cidade As String
+        Get
+            Return _Contabilista_Cod_IBGE_Cidade
+        End Get
+        Set(value As String)
+            SetProperty(_Contabilista_Cod_IBGE_Cidade, value)
+        End Set
+    End Property
+
+    Private _Contabilista_Cod_IBGE_UF As String = ""
+    Public Property Contabilista_Cod_IBGE_UF As String
+        Get
+            Return _Contabilista_Cod_IBGE_UF
+        End Get
+        Set(value As String)
+            SetProperty(_Contabilista_Cod_IBGE_UF, value)
+        End Set
+    End Property
+
+    Private _NFCe_Logotipo_Danfe As String = ""
+    Public Property NFCe_Logotipo_Danfe As String
+        Get
+            Return _NFCe_Logotipo_Danfe
+        End Get
+        Set(value As String)
+            SetProperty(_NFCe_Logotipo_Danfe, value)
+        End Set
+    End Property
+
+    Private _SAT_Assinatura As String = ""
+    Public Property SAT_Assinatura As String
+        Get
+            Return _SAT_Assinatura
+        End Get
+        Set(value As String)
+            SetProperty(_SAT_Assinatura, value)
+        End Set
+    End Property
+
+    Private _Cor_Linhas_Relatorios As String = ""
+    Public Property Cor_Linhas_Relatorios As String
+        Get
+            Return _Cor_Linhas_Relatorios
+        End Get
+        Set(value As String)
+            SetProperty(_Cor_Linhas_Relatorios, value)
+        End Set
+    End Property
+
 End Class

@@ -80,6 +80,16 @@ Public Class Classe_Cidades_Cadastro
     End Property
 
     ''' <summary>
+    ''' The IBGE code of the state of the city found by VerificaCodigoIBGE (the first two digits of its code; "" when none).
+    ''' </summary>
+    Public ReadOnly Property Codigo_Estado_IBGE As String
+        Get
+            If Codigo_Cidade_IBGE <= 0 Then Return ""
+            Return Codigo_Cidade_IBGE.ToString().Substring(0, 2)
+        End Get
+    End Property
+
+    ''' <summary>
     ''' Looks up the registered city of that name and state (an address of a register) and keeps its
     ''' key and IBGE code in Ordem_Cidade and Codigo_Cidade_IBGE (0 when it is not registered or has no code).
     ''' </summary>

@@ -455,23 +455,50 @@ Public Class Classe_Cli_For
 
     ''' <summary>
     ''' Makes the customer/supplier register of the employee (type "U", employee) from his name, document and address,
-    ''' with the code Codigo when Informar_Codigo (checked against the other registers and the employees' code range),
-    ''' otherwise the next free code of that range; the new row stays in Linha.
+    ''' with the code Codigo when Informar_Codigo, otherwise the next free code of that type's range; the new row stays
+    ''' in Linha.
     ''' </summary>
     Public Sub Gravar_Funcionario_Cli_For(Funcionario As Funcionarios, Informar_Codigo As Boolean, Codigo As Long)
         If Funcionario Is Nothing OrElse String.IsNullOrWhiteSpace(Funcionario.Nome) Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Nome", "Informe o nome do funcionário antes de cadastrá-lo como fornecedor.")
+        Gravar_Cadastro_Proprio("U", Informar_Codigo, Codigo,
+                                Sub(C)
+                                    C.Nome = Funcionario.Nome
+                                    C.CPF = Funcionario.CPF
+                                    C.Endereco = Funcionario.Endereco
+                                    C.Bairro = Funcionario.Bairro
+                                    C.Cidade = Funcionario.Cidade
+                                    C.Estado = Funcionario.Estado
+                                    C.CEP = Funcionario.CEP
+                                End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Makes the customer register of the branch (a company: its name, CNPJ, IE and address), with the code Codigo
+    ''' when Informar_Codigo, otherwise the next free customer code; the new row stays in Linha.
+    ''' </summary>
+    Public Sub Gravar_Filial_Cli_For(Filial As Filiais, Informar_Codigo As Boolean, Codigo As Long)
+        If Filial Is Nothing OrElse String.IsNullOrWhiteSpace(Filial.Nome) Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Nome", "Informe o nome da filial antes de cadastrá-la como cliente.")
+        Gravar_Cadastro_Proprio("C", Informar_Codigo, Codigo,
+                                Sub(C)
+                                    C.Nome = Filial.Nome
+                                    C.Fisica_Juridica = "J"
+                                    C.CNPJ = Filial.CNPJ
+                                    C.Endereco = Filial.Endereco
+                                    C.Bairro = Filial.Bairro
+                                    C.Cidade = Filial.Cidade
+                                    C.Estado = Filial.UF
+                                    C.CEP = Filial.CEP
+                                End Sub)
+    End Sub
+
+    ''' <summary>A new register of type Tipo filled by Preencher, with the code given (checked) or the next free one of the type's range.</summary>
+    Private Sub Gravar_Cadastro_Proprio(Tipo As String, Informar_Codigo As Boolean, Codigo As Long, Preencher As Action(Of Cli_For))
         Nova_Linha()
-        Linha.Tipo = "U"
-        Linha.Nome = Funcionario.Nome
-        Linha.CPF = Funcionario.CPF
-        Linha.Endereco = Funcionario.Endereco
-        Linha.Bairro = Funcionario.Bairro
-        Linha.Cidade = Funcionario.Cidade
-        Linha.Estado = Funcionario.Estado
-        Linha.CEP = Funcionario.CEP
-        Dim Faixa = Configuracao.Faixa_Codigo(Linha.Tipo)
+        Linha.Tipo = Tipo
+        Preencher(Linha)
+        Dim Faixa = Configuracao.Faixa_Codigo(Tipo)
         If Informar_Codigo Then
-            If Codigo <= 0 Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Código", "Informe o código do fornecedor.")
+            If Codigo <= 0 Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Código", "Informe o código do cadastro.")
             Verificar_Faixa(Codigo, Faixa.Item1, Faixa.Item2)
             Linha.Codigo = Codigo.ToString()
             Dim Repetido = Busca_Codigo_Repetido(Linha.Codigo)

@@ -17,6 +17,13 @@ Public Class Classe_Configuracoes_Filtros_Funcionarios
     ''' <summary>The branch whose employees are listed (none: all).</summary>
     Public ReadOnly Property Detalhe_Filial As New Detalhes_Sub_Tabela(Of Filiais)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
 
+    ''' <summary>The branch whose employees are listed, as the add-employees screen names it.</summary>
+    Public ReadOnly Property Detalhe_Filiais As Detalhes_Sub_Tabela(Of Filiais)
+        Get
+            Return Detalhe_Filial
+        End Get
+    End Property
+
     ''' <summary>
     ''' Carregar: the filters start from those the user stored for the employee search; otherwise
     ''' from the defaults, for this search only.

@@ -73,6 +73,9 @@ Public Class Classe_Filial
         Detalhe_Cli_For.Valor_Salvar = If(Linha.Ordem_Cli_For = 0, Nothing, CObj(Linha.Ordem_Cli_For))
         Controlador_Feriados.Pesquisar(Linha.Ordem)
         Controlador_IE_Substituto.Pesquisar(Linha.Ordem)
+        Detalhe_Operacao_Estadual.Valor_Salvar = If(Linha.Ordem_Operacao_Estadual = 0, Nothing, CObj(Linha.Ordem_Operacao_Estadual))
+        Detalhe_Funcionario_Compra.Valor_Salvar = If(Linha.Ordem_Funcionario_Compra = 0, Nothing, CObj(Linha.Ordem_Funcionario_Compra))
+        Controlador_Certificados.Pesquisar(Linha.Ordem)
     End Sub
 
     ''' <summary>The code and name of another branch with the code Codigo ("" when none).</summary>
@@ -96,10 +99,64 @@ Public Class Classe_Filial
         Dim Repetida = Busca_Codigo_Repetido(Linha.Codigo)
         If Repetida <> "" Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Incorreto("Código", "O código já está em uso pela filial " & Repetida & ".")
         Linha.Ordem_Cli_For = CInt(If(Detalhe_Cli_For.Valor_Salvar, 0))
+        Linha.Ordem_Operacao_Estadual = CInt(Val(If(Detalhe_Operacao_Estadual.Valor_Salvar, 0)))
+        Linha.Ordem_Funcionario_Compra = CInt(Val(If(Detalhe_Funcionario_Compra.Valor_Salvar, 0)))
         MyBase.Gravar_Linha()
         Mudou_Foto = False
+        If Controlador_Certificados.Ordem_Filial = Linha.Ordem OrElse Controlador_Certificados.Ordem_Filial = 0 Then Controlador_Certificados.Gravar(Linha.Ordem)
     End Sub
 #End Region
+
+    ''' <summary>
+    ''' Writes the branch (Gravar_Linha); Atualizar_Filial_Atual: when it is the branch the program works for, the
+    ''' program's copy of it is replaced by the row written.
+    ''' </summary>
+    Public Overloads Sub Gravar_Linha(Atualizar_Filial_Atual As Boolean)
+        Gravar_Linha()
+        If Not Atualizar_Filial_Atual Then Exit Sub
+        Dim Atual = TryCast(Ambiente.Filial_Atual.Instancia, Filiais)
+        If Atual IsNot Nothing AndAlso Atual.Ordem = Linha.Ordem Then Ambiente.Filial_Atual.Instancia = Linha
+    End Sub
+
+    ''' <summary>Opens today for the branch of the row (it works only on open days); nothing when today is open already.</summary>
+    Public Sub Abrir_Dia_Para_Filial()
+        If Linha Is Nothing OrElse Linha.Ordem = 0 Then Exit Sub
+        Dim Ordem_Filial = Linha.Ordem, Hoje = Date.Today
+        Using Dias As New Classe_Abrir_Fechar_Dias
+            If Dias.Contexto_Lista.Set(Of View_Dias_Abertos)().Any(Function(D) D.Ordem_Filial = Ordem_Filial AndAlso D.Dia_Aberto = Hoje) Then Exit Sub
+            Dias.Linha.Ordem_Filial = Ordem_Filial
+            Dias.Linha.Dia_Aberto = Hoje
+            Dias.Gravar_Linha()
+        End Using
+    End Sub
+
+    Private _Detalhe_Operacao_Estadual As Detalhes_Sub_Tabela(Of Operacoes)
+    Private _Detalhe_Funcionario_Compra As Detalhes_Sub_Tabela(Of Funcionarios)
+    Private _Controlador_Certificados As Classe_Certificados
+
+    ''' <summary>The exit operation the branch uses for its sales within the state (Ordem_Operacao_Estadual).</summary>
+    Public ReadOnly Property Detalhe_Operacao_Estadual As Detalhes_Sub_Tabela(Of Operacoes)
+        Get
+            If _Detalhe_Operacao_Estadual Is Nothing Then _Detalhe_Operacao_Estadual = New Detalhes_Sub_Tabela(Of Operacoes)(Conexao, "Codigo", "Nome", "Ordem", 0, Function(O) O.Entrada_Saida = "S")
+            Return _Detalhe_Operacao_Estadual
+        End Get
+    End Property
+
+    ''' <summary>The employee the branch's purchases are made by (Ordem_Funcionario_Compra), active employees only.</summary>
+    Public ReadOnly Property Detalhe_Funcionario_Compra As Detalhes_Sub_Tabela(Of Funcionarios)
+        Get
+            If _Detalhe_Funcionario_Compra Is Nothing Then _Detalhe_Funcionario_Compra = New Detalhes_Sub_Tabela(Of Funcionarios)(Conexao, "Codigo", "Nome", "Ordem", 0, Function(F) Not F.Inativo)
+            Return _Detalhe_Funcionario_Compra
+        End Get
+    End Property
+
+    ''' <summary>The digital certificates of the branch.</summary>
+    Public ReadOnly Property Controlador_Certificados As Classe_Certificados
+        Get
+            If _Controlador_Certificados Is Nothing Then _Controlador_Certificados = New Classe_Certificados
+            Return _Controlador_Certificados
+        End Get
+    End Property
 
 #Region "Feriados e IE substituto"
     Private _Controlador_Feriados As Classe_Filial_Feriados
