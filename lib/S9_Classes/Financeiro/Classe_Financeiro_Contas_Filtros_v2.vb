@@ -32,6 +32,8 @@ Public Class Classe_Financeiro_Contas_Filtros_v2
     ''' <summary>The supplier (bank) the cheques were sent to in custody or discount.</summary>
     Public ReadOnly Property Detalhe_Fornecedor_Custodia As New Detalhes_Sub_Tabela(Of Cli_For, Detalhe_Sub_Tabela_Padrao)(Conexao, "Codigo", "Nome", "Ordem")
     Public ReadOnly Property Detalhe_Adm_Cartao As New Detalhes_Sub_Tabela(Of Administradoras_Cartao, Financeiro_Contas)(Conexao, "Codigo", "Nome", "Codigo")
+    ''' <summary>Only the card accounts of administrators of this brand.</summary>
+    Public ReadOnly Property Detalhe_Bandeira As New Detalhes_Sub_Tabela(Of Bandeiras, Detalhe_Sub_Tabela_Padrao)(Conexao, "Codigo", "Nome", "Ordem")
 
     ''' <summary>The layout of the search these filters belong to (its first fields and group of account kinds).</summary>
     Public Property Controlador_Financeiro_Contas_Filtros_Configuracoes As Classe_Financeiro_Contas_Filtros_Configuracoes_v2
@@ -118,7 +120,7 @@ Public Class Classe_Financeiro_Contas_Filtros_v2
             Envia_Propriedade_Alterada(P.Name)
         Next
         Lista_Cheques_Carnes.Clear()
-        For Each D As Detalhes_Sub_Tabela In {Detalhe_Cli_For, Detalhe_Fornecedor_Custodia, Detalhe_Vendedor, Detalhe_Plano_Contas, Detalhe_Centro_Custos, Detalhe_Conta_Bancaria, Detalhe_Adm_Cartao}
+        For Each D As Detalhes_Sub_Tabela In {Detalhe_Cli_For, Detalhe_Fornecedor_Custodia, Detalhe_Vendedor, Detalhe_Plano_Contas, Detalhe_Centro_Custos, Detalhe_Conta_Bancaria, Detalhe_Adm_Cartao, Detalhe_Bandeira}
             D.Inicializar()
         Next
     End Sub
@@ -205,6 +207,14 @@ Public Class Classe_Financeiro_Contas_Filtros_v2
         If (Check_Banco OrElse Por_Banco_Obrigatorio) AndAlso Banco <> 0 Then Consulta = Consulta.Where(Function(C) C.Ordem_Conta_Bancaria = Banco)
         Dim Administradora = If(Detalhe_Adm_Cartao.Valor_Salvar Is Nothing, "", CStr(Detalhe_Adm_Cartao.Valor_Salvar).Trim())
         If Administradora <> "" Then Consulta = Consulta.Where(Function(C) C.Codigo_Administradoras_Cartao = Administradora)
+        Dim Bandeira = Ordem_Informada(Detalhe_Bandeira)
+        If Bandeira <> 0 Then
+            Dim Da_Bandeira As List(Of String)
+            Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+                Da_Bandeira = Contexto.Set(Of Administradoras_Cartao)().Where(Function(A) A.Ordem_Bandeira = Bandeira).Select(Function(A) A.Codigo).ToList()
+            End Using
+            Consulta = Consulta.Where(Function(C) Da_Bandeira.Contains(C.Codigo_Administradoras_Cartao))
+        End If
 
         If Check_Emissao AndAlso Data_Emissao_De.HasValue Then
             Dim De = Data_Emissao_De.Value.Date, Ate = If(Data_Emissao_Ate, Data_Emissao_De).Value.Date.AddDays(1)
