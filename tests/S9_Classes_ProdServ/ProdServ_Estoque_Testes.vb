@@ -23,4 +23,20 @@ Public Class ProdServ_Estoque_Testes
         Assert.Equal(0D, Classe_ProdServ_Estoque.Saldo(Itens.AsQueryable(), Movimentos.AsQueryable(), 7, 0))
     End Sub
 
+    <Fact>
+    Public Sub Busca_sem_estoque_desmarcado_lista_so_produtos_com_saldo_na_filial()
+        Dim Movimentos As New List(Of Movimento) From {
+            New Movimento With {.Ordem = 1, .Ordem_Filial = 1, .Tipo_Operacao = "E"},
+            New Movimento With {.Ordem = 2, .Ordem_Filial = 1, .Tipo_Operacao = "S"}}
+        Dim Itens As New List(Of View_Movimento_Prod_Serv) From {
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 1, .Quantidade = 2, .Estoque_Efetivado = 1},
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 2, .Quantidade = 2, .Estoque_Efetivado = 1},
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 2, .Ordem_Prod_Serv = 2, .Quantidade = 2, .Estoque_Efetivado = 1}}
+        Dim Produtos As New List(Of Prod_Serv) From {New Prod_Serv With {.Ordem = 1}, New Prod_Serv With {.Ordem = 2}, New Prod_Serv With {.Ordem = 3}}
+
+        Dim Com_Saldo = Classe_ProdServ_Estoque.Com_Estoque(Produtos.AsQueryable(), Itens.AsQueryable(), Movimentos.AsQueryable(), 1).Select(Function(P) P.Ordem).ToArray()
+
+        Assert.Equal({1}, Com_Saldo)
+    End Sub
+
 End Class

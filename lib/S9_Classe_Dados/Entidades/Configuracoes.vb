@@ -36,4 +36,24 @@ Public Class Configuracoes
         End Set
     End Property
 
+    Private _Tela As String
+    Public Property Tela As String
+        Get
+            Return _Tela
+        End Get
+        Set(value As String)
+            SetProperty(_Tela, value)
+        End Set
+    End Property
+
+    Private _Valor As String
+    Public Property Valor As String
+        Get
+            Return _Valor
+        End Get
+        Set(value As String)
+            SetProperty(_Valor, value)
+        End Set
+    End Property
+
 End Class

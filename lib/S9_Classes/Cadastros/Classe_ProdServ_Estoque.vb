@@ -38,4 +38,16 @@ Public Class Classe_ProdServ_Estoque
         End Using
     End Function
 
+    ''' <summary>
+    ''' The products of Consulta with stock in the branch Ordem_Filial (0: in any branch), by the rule of Saldo.
+    ''' </summary>
+    Public Shared Function Com_Estoque(Consulta As IQueryable(Of Prod_Serv), Itens As IQueryable(Of View_Movimento_Prod_Serv), Movimentos As IQueryable(Of Movimento), Ordem_Filial As Integer) As IQueryable(Of Prod_Serv)
+        Dim Entrada = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada))
+        Return Consulta.Where(Function(P) (From I In Itens
+                                           Join M In Movimentos On I.Ordem_Movimento Equals M.Ordem
+                                           Where I.Ordem_Prod_Serv = P.Ordem AndAlso I.Estoque_Efetivado <> 0 AndAlso Not I.Linha_Excluida AndAlso
+                                                 (Ordem_Filial = 0 OrElse M.Ordem_Filial = Ordem_Filial)
+                                           Select CType(If(M.Tipo_Operacao = Entrada, I.Quantidade, -I.Quantidade), Decimal?)).Sum() > 0D)
+    End Function
+
 End Class
