@@ -42,4 +42,15 @@ Public Class SAT_Fiscal_Relatorios_Testes
         Assert.Equal("Nota Inicial", Assert.Throws(Of Campo_Incorreto)(Sub() Exportar.Validar()).Nome_Campo)
     End Sub
 
+    <Fact>
+    Public Sub Status_Do_SAT_Le_Os_Campos_Da_Resposta()
+        Dim Status = Classe_Sat_Consulta_Status_Operacao.Ler_Resposta("1|10000|Resposta com sucesso|||900004019|DHCP|10.0.0.5|00:11|255.255.255.0|10.0.0.1|8.8.8.8|8.8.4.4|CONECTADO|ALTO|4 GB|1 GB|20260101120000|01.00.00|00.07|35260111|35260100|35260111|20260101110000|20260101115000|20250101|20300101|0")
+        Assert.Equal("10000", Status.Codigo_Mensagem_Retorno)
+        Assert.Equal("10.0.0.5", Status.Info_IP)
+        Assert.Equal("8.8.8.8 / 8.8.4.4", Status.Info_DNS12)
+        Assert.Equal("1 GB / 4 GB", Status.Info_Memoria_Total_Dispo)
+        Assert.Equal("20300101", Status.Info_Data_Vencimento_Certificado_Instaldo)
+        Assert.Equal("0", Status.Info_Estado_operacao_SAT)
+    End Sub
+
 End Class
