@@ -82,6 +82,7 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Escritorio, "Abrir / Fechar Dias", "Abrir_Fechar_Dias", Function() New Tela_Abrir_Fechar_Dias)
         Entrada(Menu_Principal.Escritorio, "Configuração de Fontes", "Configuracao_Fontes", Function() New Tela_Configuracao_Fontes)
         Entrada(Menu_Principal.Escritorio, "Informações do Sistema e Banco de Dados", "Informacoes_Sistema_BD", Function() New Tela_Informacoes_Sistema_BD)
+        Entrada(Menu_Principal.Escritorio, "Configuração Expressa", "Configuracao_Expressa", Function() New Tela_Configuracao_Expressa)
 
         Menu_Principal.Items.Add(SubMenu_Relatorios)
         Entrada(SubMenu_Relatorios, "Plano de Contas", "Relatorio_Plano_Contas", Function() New Tela_Rel_Plano_Contas)

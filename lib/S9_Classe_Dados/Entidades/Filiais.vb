@@ -136,6 +136,17 @@ Public Class Filiais
         End Set
     End Property
 
+    Private _CRT As Integer
+    ''' <summary>The branch's tax regime code (CRT of the fiscal documents; 0: not informed).</summary>
+    Public Property CRT As Integer
+        Get
+            Return _CRT
+        End Get
+        Set(value As Integer)
+            SetProperty(_CRT, value)
+        End Set
+    End Property
+
     Private _Financeiro_Carencia As Integer
     Public Property Financeiro_Carencia As Integer
         Get
