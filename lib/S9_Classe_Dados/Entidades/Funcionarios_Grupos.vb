@@ -26,4 +26,15 @@ Public Class Funcionarios_Grupos
         End Set
     End Property
 
+    Private _Ordem_Grupo As Integer
+    ''' <summary>The group (Grupos_Funcionarios) the employee belongs to.</summary>
+    Public Property Ordem_Grupo As Integer
+        Get
+            Return _Ordem_Grupo
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Grupo, value)
+        End Set
+    End Property
+
 End Class

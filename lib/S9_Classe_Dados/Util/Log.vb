@@ -12,7 +12,7 @@ Namespace Util.Log
             Gravar_Entrada(Modulo.ToString, Telas.ToString, Acao.ToString, Descricao)
         End Sub
 
-        Public Sub Escrever(Modulo As [Enum].Modulo, Telas As [Enum].Telas, Acao As [Enum].Acao_INTERMEDIARIO, Optional Descricao As String = "")
+        Public Sub Escrever(Modulo As [Enum].Modulo, Telas As [Enum].Telas, Optional Acao As [Enum].Acao_INTERMEDIARIO = [Enum].Acao_INTERMEDIARIO.NENHUMA, Optional Descricao As String = "")
             Gravar_Entrada(Modulo.ToString, Telas.ToString, Acao.ToString, Descricao)
         End Sub
 

@@ -65,6 +65,10 @@ Public Class Classe_Funcionarios
 
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
         Dim Consulta = Filtrar(Contexto_Pesquisa.Set(Of Funcionarios)(), _Texto_Pesquisa, Controlador_Filtro, Id_Gerente)
+        If Nao_Pesquisar_Atual AndAlso Ambiente.Usuario_Atual.Instancia IsNot Nothing Then
+            Dim Atual = CInt(Ambiente.Usuario_Atual.Instancia.Ordem)
+            Consulta = Consulta.Where(Function(F) F.Ordem <> Atual)
+        End If
         If Pesquisa_Filtro_Obrigatorio Is Nothing Then Return Consulta
         ' The condition is code, not a query: the rows are read and then checked.
         Return Consulta.AsEnumerable().Where(Pesquisa_Filtro_Obrigatorio).ToList().AsQueryable()
@@ -573,6 +577,20 @@ Public Class Classe_Funcionarios
             Next
             Contexto.SaveChanges()
         End Using
+    End Sub
+#End Region
+
+#Region "Busca para mensagens"
+    ''' <summary>The searches leave out the user logged in (a message is not sent to its sender).</summary>
+    Public Property Nao_Pesquisar_Atual As Boolean
+
+    ''' <summary>Puts in each employee of the search list his main photo (Foto_Imagem).</summary>
+    Public Sub Buscar_Fotos_Pesquisa()
+        If Lista Is Nothing Then Exit Sub
+        Dim Fotos As New Classe_Funcionarios_Fotos
+        For Each Funcionario In Lista.OfType(Of Funcionarios)().ToList()
+            Funcionario.Foto_Imagem = Fotos.Configura_Foto(Funcionario.Ordem, 0)
+        Next
     End Sub
 #End Region
 

@@ -1,0 +1,21 @@
+Imports S9_Ambiente
+Imports S9_Classe_Dados
+
+''' <summary>The groups of employees (table Grupos_Funcionarios), listed by name for the screens that address them.</summary>
+Public Class Classe_Grupos_Funcionarios
+    Inherits S9Classe_Dados(Of Grupos_Funcionarios)
+
+    Public Sub New()
+        MyBase.New(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+    End Sub
+
+    Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
+        Return Contexto_Pesquisa.Set(Of Grupos_Funcionarios)().OrderBy(Function(G) G.Nome)
+    End Function
+
+    ''' <summary>Lists every group, by name.</summary>
+    Public Sub Pesquisar_Todos()
+        Executa_Pesquisa(Monta_Query_Pro(Contexto_Lista), 1, True, True)
+    End Sub
+
+End Class

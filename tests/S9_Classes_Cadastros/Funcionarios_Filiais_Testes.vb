@@ -1,0 +1,18 @@
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports Xunit
+
+Public Class Funcionarios_Filiais_Testes
+
+    <Fact>
+    Public Sub O_Assistente_Copia_As_Configuracoes_Da_Filial_De_Origem_Mas_Nao_A_Chave_O_Codigo_E_O_Nome()
+        Dim Origem As New Filiais With {.Ordem = 1, .Codigo = "1", .Nome = "Matriz", .UF = "SP", .Financeiro_Multa = 2D, .Somente_Dias_Abertos = True, .Ordem_Operacao_Estadual = 7}
+        Dim Destino As New Filiais With {.Ordem = 5, .Codigo = "5", .Nome = "Loja 5", .UF = "RJ"}
+
+        Classe_Assistente_Nova_Filial.Copiar_Configuracoes(Origem, Destino)
+
+        Assert.Equal({5, "5", "Loja 5"}, New Object() {Destino.Ordem, Destino.Codigo, Destino.Nome})
+        Assert.Equal({"SP", "2", "True", "7"}, New String() {Destino.UF, Destino.Financeiro_Multa.ToString(), Destino.Somente_Dias_Abertos.ToString(), Destino.Ordem_Operacao_Estadual.ToString()})
+    End Sub
+
+End Class
