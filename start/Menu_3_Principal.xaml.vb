@@ -102,6 +102,7 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "NF-e Emitidas", "Relatorio_NFe_Emitidas", Function() New Tela_Relatorio_Nfe_Emitidas)
         Entrada(SubMenu_Relatorios, "NFC-e Emitidas", "Relatorio_NFCe_Emitidas", Function() New Tela_Relatorio_NFCe_Emitidas)
         Entrada(SubMenu_Relatorios, "Demonstrativo de Resultados por Períodos", "Relatorio_Demonstrativo_Resultado_Periodo", Function() New Tela_Rel_Demonstrativo_Resultado_Periodo)
+        Entrada(SubMenu_Relatorios, "Produtos em Promoção", "Relatorio_Prod_Serv_Promocao", Function() New Tela_Rel_Prod_Serv_Promocao)
         Menu_Principal.Movimento.Items.Add(SubMenu_Fiscal_SAT)
         Entrada(SubMenu_Fiscal_SAT, "Extrair Log", "SAT_Log", Function() New Tela_SAT_Log)
         Entrada(SubMenu_Fiscal_SAT, "Teste Fim a Fim", "SAT_Teste_Fim_Fim", Function() New Tela_SAT_Teste_Fim_Fim)
