@@ -41,6 +41,15 @@ Public Class Classe_Mensagens
     ''' <summary>The folder listed (a basic folder's name or one of the employee's folders).</summary>
     Public Property Pasta_Atual As String = Ex_Enumeradores.Ler_Nome(Pastas_Basicas_Mensagem.Meu_E_mail)
 
+    Private _Controlador_Configuracoes As Classe_Mensagens_Configuracoes
+    ''' <summary>The user's message settings.</summary>
+    Public ReadOnly Property Controlador_Configuracoes As Classe_Mensagens_Configuracoes
+        Get
+            If _Controlador_Configuracoes Is Nothing Then _Controlador_Configuracoes = New Classe_Mensagens_Configuracoes
+            Return _Controlador_Configuracoes
+        End Get
+    End Property
+
     ''' <summary>The most messages a search reads (0: all).</summary>
     Public Property Limite_Pesquisa As Integer
         Get
