@@ -86,4 +86,24 @@ Public Class View_Contatos_Efetuados_Tipo
         End Set
     End Property
 
+    Private _Ordem_Tipo_Contato As Integer
+    Public Property Ordem_Tipo_Contato As Integer
+        Get
+            Return _Ordem_Tipo_Contato
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Tipo_Contato, value)
+        End Set
+    End Property
+
+    Private _Codigo_Tipo_Contato As String
+    Public Property Codigo_Tipo_Contato As String
+        Get
+            Return _Codigo_Tipo_Contato
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_Tipo_Contato, value)
+        End Set
+    End Property
+
 End Class

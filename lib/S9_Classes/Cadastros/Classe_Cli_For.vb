@@ -187,6 +187,95 @@ Public Class Classe_Cli_For
         End Using
     End Sub
 
+    Private _Linha_Pesquisa As Cli_For
+
+    ''' <summary>The row picked in the search being edited on its own (the current row when none was picked).</summary>
+    Public Property Linha_Pesquisa As Cli_For
+        Get
+            Return If(_Linha_Pesquisa, Linha)
+        End Get
+        Set(value As Cli_For)
+            _Linha_Pesquisa = value
+            Envia_Propriedade_Alterada("Linha_Pesquisa")
+        End Set
+    End Property
+
+    ''' <summary>The code of another row named Nome (0 when none is).</summary>
+    Public Function Busca_Nome_Repetido(Nome As String) As Long
+        Nome = If(Nome, "").Trim()
+        If Nome = "" Then Return 0
+        Return Codigo_Outro_Cadastro(Function(C) C.Nome = Nome)
+    End Function
+
+    ''' <summary>The code of another row with the CPF (digits compared; 0 when none has it).</summary>
+    Public Function Busca_CPF_Repetido(CPF As String) As Long
+        Dim Digitos = JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(If(CPF, ""))
+        If Digitos = "" Then Return 0
+        Dim Ordem_Atual = If(Linha Is Nothing, 0, Linha.Ordem)
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Outros = Contexto.Set(Of Cli_For)().AsNoTracking().Where(Function(C) C.Ordem <> Ordem_Atual AndAlso C.CPF <> "").Select(Function(C) New With {C.Codigo, C.CPF}).ToList()
+            Dim Outro = Outros.FirstOrDefault(Function(C) JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(C.CPF) = Digitos)
+            Return If(Outro Is Nothing, 0, Codigo_Numerico(Outro.Codigo))
+        End Using
+    End Function
+
+    Private Function Codigo_Outro_Cadastro(Condicao As Linq.Expressions.Expression(Of Func(Of Cli_For, Boolean))) As Long
+        Dim Ordem_Atual = If(Linha Is Nothing, 0, Linha.Ordem)
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Outro = Contexto.Set(Of Cli_For)().AsNoTracking().Where(Condicao).FirstOrDefault(Function(C) C.Ordem <> Ordem_Atual)
+            Return If(Outro Is Nothing, 0, Codigo_Numerico(Outro.Codigo))
+        End Using
+    End Function
+
+    Private Shared Function Codigo_Numerico(Codigo As String) As Long
+        Dim Valor As Long
+        Long.TryParse(Codigo, Valor)
+        Return Valor
+    End Function
+
+    ''' <summary>The city typed for the main address, checked by VerificaCidadeCadastrada.</summary>
+    Public Property Cidade As String
+
+    ''' <summary>
+    ''' Looks Cidade up among the registered cities of the row's state: the row keeps its key
+    ''' (Ordem_Cidade, 0 when it is not registered). Returns whether it is registered.
+    ''' </summary>
+    Public Function VerificaCidadeCadastrada() As Boolean
+        Controlador_Cidade_Cadastrais.VerificaCodigoIBGE(If(Cidade, Linha.Cidade), Linha.Estado)
+        Linha.Ordem_Cidade = Controlador_Cidade_Cadastrais.Ordem_Cidade
+        Return Linha.Ordem_Cidade <> 0
+    End Function
+
+    ''' <summary>
+    ''' Looks up the city of the billing address (Cobranca) or of the delivery address (Entrega) among
+    ''' the registered cities, apart from the main one; returns whether it is registered.
+    ''' </summary>
+    Public Function Verifica_Cidade_EntCob(Cobranca As Boolean, Optional Entrega As Boolean = False) As Boolean
+        If Cobranca Then
+            Controlador_Cidade_Cobranca.VerificaCodigoIBGE(Linha.Cidade_Cob, Linha.Estado_Cob)
+            Return Controlador_Cidade_Cobranca.Ordem_Cidade <> 0
+        End If
+        Controlador_Cidade_Entrega.VerificaCodigoIBGE(Linha.Cidade_Entr, Linha.Estado_Entr)
+        Return Controlador_Cidade_Entrega.Ordem_Cidade <> 0
+    End Function
+
+    ''' <summary>
+    ''' Moves every customer/supplier of the seller Vendedor_Atual (first or second seller) to
+    ''' Novo_Vendedor; returns how many registers changed.
+    ''' </summary>
+    Public Function Altera_Vendedor_Todos_Cli_For(Vendedor_Atual As Integer, Novo_Vendedor As Integer) As Integer
+        If Vendedor_Atual = 0 OrElse Vendedor_Atual = Novo_Vendedor Then Return 0
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Cadastros = Contexto.Set(Of Cli_For)().Where(Function(C) C.Ordem_Vendedor = Vendedor_Atual OrElse C.Ordem_Vendedor2 = Vendedor_Atual).ToList()
+            For Each Cadastro In Cadastros
+                If Cadastro.Ordem_Vendedor = Vendedor_Atual Then Cadastro.Ordem_Vendedor = Novo_Vendedor
+                If Cadastro.Ordem_Vendedor2 = Vendedor_Atual Then Cadastro.Ordem_Vendedor2 = Novo_Vendedor
+            Next
+            Contexto.SaveChanges()
+            Return Cadastros.Count
+        End Using
+    End Function
+
     ''' <summary>Gives the saved row its first contact: itself, by its name and first phone.</summary>
     Public Sub Gravar_Primeiro_Contato()
         Controlador_Contatos.Nova_Linha(Linha.Ordem)
@@ -386,6 +475,25 @@ Public Class Classe_Cli_For
             Return _Detalhe_Tecnico2
         End Get
     End Property
+    Private _Detalhe_Pais_Cob As Detalhes_Sub_Tabela(Of Paises)
+    Private _Detalhe_Pais_Entr As Detalhes_Sub_Tabela(Of Paises)
+
+    ''' <summary>The country of the row's billing address.</summary>
+    Public ReadOnly Property Detalhe_Pais_Cob As Detalhes_Sub_Tabela(Of Paises)
+        Get
+            If _Detalhe_Pais_Cob Is Nothing Then _Detalhe_Pais_Cob = New Detalhes_Sub_Tabela(Of Paises)(Conexao, "Codigo", "Nome", "Ordem")
+            Return _Detalhe_Pais_Cob
+        End Get
+    End Property
+
+    ''' <summary>The country of the row's delivery address.</summary>
+    Public ReadOnly Property Detalhe_Pais_Entr As Detalhes_Sub_Tabela(Of Paises)
+        Get
+            If _Detalhe_Pais_Entr Is Nothing Then _Detalhe_Pais_Entr = New Detalhes_Sub_Tabela(Of Paises)(Conexao, "Codigo", "Nome", "Ordem")
+            Return _Detalhe_Pais_Entr
+        End Get
+    End Property
+
     Private _Detalhe_Paises As Detalhes_Sub_Tabela(Of Paises)
 
     ''' <summary>The country of the row.</summary>

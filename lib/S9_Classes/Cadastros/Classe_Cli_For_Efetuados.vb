@@ -21,6 +21,9 @@ Public Class Classe_Cli_For_Efetuados
     ''' <summary>The employee who made the contact.</summary>
     Public ReadOnly Property Detalhe_Funcionario As New Detalhes_Sub_Tabela(Of Funcionarios)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
 
+    ''' <summary>The kind of the contact (Ordem_Tipo_Contato), with the register of the kinds.</summary>
+    Public ReadOnly Property Detalhe_Tipo_Contato As New Detalhes_Sub_Tabela(Of Tipo_Contato_Efetuado)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+
     ''' <summary>Reads employees for the contact (the employee search and its row).</summary>
     Public ReadOnly Property Controlador_Funcionario As Classe_Funcionarios
         Get
@@ -42,6 +45,8 @@ Public Class Classe_Cli_For_Efetuados
         If Ordem_Cli_For = 0 Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Cliente/Fornecedor", "Grave o cadastro antes de registrar um contato.")
         Linha.Ordem_Cli_For = Ordem_Cli_For
         Linha.Ordem_Funcionario = CInt(If(Detalhe_Funcionario.Valor_Salvar, 0))
+        Linha.Ordem_Tipo_Contato = CInt(If(Detalhe_Tipo_Contato.Valor_Salvar, 0))
+        Linha.Codigo_Tipo_Contato = Convert.ToString(Detalhe_Tipo_Contato.Valor_Chave)
         Linha.Codigo_Funcionario = Convert.ToString(Detalhe_Funcionario.Valor_Chave)
         Linha.Nome_Funcionario = Convert.ToString(Detalhe_Funcionario.Valor_Detalhe)
         If Not Linha.Data.HasValue Then Linha.Data = Now

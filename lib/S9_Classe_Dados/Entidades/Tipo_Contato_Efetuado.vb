@@ -1,0 +1,50 @@
+Imports JaltaRio_Classe_Dados
+
+''' <summary>
+''' Row of the table Tipo_Contato_Efetuado: a kind of contact made with a customer/supplier (call,
+''' visit, e-mail ...), by code and name.
+''' </summary>
+Public Class Tipo_Contato_Efetuado
+    Inherits BindableBase
+
+    Private _Ordem As Integer
+    Public Property Ordem As Integer
+        Get
+            Return _Ordem
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem, value)
+        End Set
+    End Property
+
+    Private _Codigo As String
+    Public Property Codigo As String
+        Get
+            Return _Codigo
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo, value)
+        End Set
+    End Property
+
+    Private _Nome As String
+    Public Property Nome As String
+        Get
+            Return _Nome
+        End Get
+        Set(value As String)
+            SetProperty(_Nome, value)
+        End Set
+    End Property
+
+    Private _Inativo As Boolean
+    Public Property Inativo As Boolean
+        Get
+            Return _Inativo
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Inativo, value)
+        End Set
+    End Property
+
+End Class
