@@ -51,6 +51,8 @@ Partial Public Class Tela_Funcionarios
     Private _Editando As Boolean = False
     Private _Espera_Circular_Editar As Espera_Circular
 
+    Private _Tela_Pai As Tela_Busca_Simples(Of S9DbContext, Funcionarios, Funcionarios, Classe_Funcionarios, Tela_Funcionarios)
+
     Public ReadOnly Property Tela_Pai As Tela_Busca_Simples(Of S9DbContext, Funcionarios, Funcionarios, Classe_Funcionarios, Tela_Funcionarios)
         Get
             Return _Tela_Pai

@@ -67,7 +67,7 @@ Public Class UC_Caixas_Transferir_Caixa
         'FUNCIONÁRIOS
         Me._Funcionario = New S9_Telas.Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Funcionarios,
                                                           S9_Classe_Dados.Funcionarios, S9_Classes.Classe_Funcionarios, S9_Telas.Tela_Funcionarios)("Funcionários - Busca",
-                                              {"Busca_Simples_Funcionarios", "Busca_Media_Funcionarios", "Busca_Completa_Funcionarios"}, filtro:=New Tela_Funcionarios_Busca_Filtro)
+                                              {"Busca_Simples_Funcionarios", "Busca_Media_Funcionarios", "Busca_Completa_Funcionarios"}, UserControl_Filtro:=New Tela_Funcionarios_Busca_Filtro)
 
         AddHandler _Funcionario.Alterou_Template, Sub(send As Object, Nome_Template As String)
 

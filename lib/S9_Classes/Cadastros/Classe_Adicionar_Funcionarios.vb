@@ -22,8 +22,15 @@ Public Class Classe_Adicionar_Funcionarios
         End If
     End Sub
 
-    ''' <summary>The filters of the employee search (kept per user for this screen).</summary>
-    Public ReadOnly Property Controlador_Filtro As New Classe_Configuracoes_Filtros_Funcionarios("Adicionar_Funcionarios")
+    Private _Controlador_Filtro As Classe_Configuracoes_Filtros_Funcionarios
+
+    ''' <summary>The filters of the employee search (kept per user for this screen; read on first use).</summary>
+    Public ReadOnly Property Controlador_Filtro As Classe_Configuracoes_Filtros_Funcionarios
+        Get
+            If _Controlador_Filtro Is Nothing Then _Controlador_Filtro = New Classe_Configuracoes_Filtros_Funcionarios("Adicionar_Funcionarios")
+            Return _Controlador_Filtro
+        End Get
+    End Property
 
     ''' <summary>The employees found that are not chosen.</summary>
     Public ReadOnly Property Funcionarios As New ObservableCollection(Of FuncionariosBase)
@@ -76,7 +83,7 @@ Public Class Classe_Adicionar_Funcionarios
         Remover_Lista(Todos, Itens)
     End Sub
 
-    Private Shared Sub Substituir(Lista As ObservableCollection(Of FuncionariosBase), Itens As IEnumerable(Of FuncionariosBase))
+    Private Sub Substituir(Lista As ObservableCollection(Of FuncionariosBase), Itens As IEnumerable(Of FuncionariosBase))
         Executar_Na_Tela(Sub()
                              Lista.Clear()
                              For Each Item In Itens
@@ -85,14 +92,22 @@ Public Class Classe_Adicionar_Funcionarios
                          End Sub)
     End Sub
 
-    ''' <summary>The lists are bound to the screen: they change on its thread (the searches run on a worker).</summary>
-    Friend Shared Sub Executar_Na_Tela(Acao As Action)
-        Dim Aplicacao = System.Windows.Application.Current
-        If Aplicacao Is Nothing OrElse Aplicacao.Dispatcher.CheckAccess() Then
+    ''' <summary>
+    ''' The lists are bound to the screen that made the controller: they change on its thread (Contexto, captured when
+    ''' the controller was made), while the searches run on a worker.
+    ''' </summary>
+    Friend Shared Sub Executar_Na_Tela(Contexto As Threading.SynchronizationContext, Acao As Action)
+        If Contexto Is Nothing OrElse Threading.SynchronizationContext.Current Is Contexto Then
             Acao()
         Else
-            Aplicacao.Dispatcher.Invoke(Acao)
+            Contexto.Send(Sub(Estado) Acao(), Nothing)
         End If
+    End Sub
+
+    Private ReadOnly _Contexto_Tela As Threading.SynchronizationContext = Threading.SynchronizationContext.Current
+
+    Private Sub Executar_Na_Tela(Acao As Action)
+        Executar_Na_Tela(_Contexto_Tela, Acao)
     End Sub
 
 End Class

@@ -12,6 +12,8 @@ Imports S9_Classe_Dados
 Public Class Classe_Adicionar_Grupos
     Inherits BindableBase
 
+    Private ReadOnly _Contexto_Tela As System.Threading.SynchronizationContext = System.Threading.SynchronizationContext.Current
+
     Public Sub New(Grupos_Selecionados As IEnumerable(Of Grupos_Funcionarios_Detalhe))
         If Grupos_Selecionados IsNot Nothing Then
             For Each Grupo In Grupos_Selecionados
@@ -45,7 +47,7 @@ Public Class Classe_Adicionar_Grupos
             If Busca <> "" Then Consulta = Consulta.Where(Function(G) G.Nome.Contains(Busca) OrElse G.Codigo = Busca)
             Encontrados = Consulta.OrderBy(Function(G) G.Nome).ToList()
         End Using
-        Classe_Adicionar_Funcionarios.Executar_Na_Tela(Sub()
+        Classe_Adicionar_Funcionarios.Executar_Na_Tela(_Contexto_Tela, Sub()
                                                            Grupos.Clear()
                                                            For Each Grupo In Encontrados
                                                                Grupos.Add(Grupo)
@@ -56,9 +58,9 @@ Public Class Classe_Adicionar_Grupos
     ''' <summary>Chooses the groups (those not chosen yet).</summary>
     Public Sub Incluir_Lista(Itens As IEnumerable(Of Grupos_Funcionarios_Detalhe))
         For Each Grupo In Itens.ToList()
-            If Not Grupos_Adicionados.Any(Function(G) G.Ordem = Grupo.Ordem) Then Classe_Adicionar_Funcionarios.Executar_Na_Tela(Sub() Grupos_Adicionados.Add(Grupo))
+            If Not Grupos_Adicionados.Any(Function(G) G.Ordem = Grupo.Ordem) Then Classe_Adicionar_Funcionarios.Executar_Na_Tela(_Contexto_Tela, Sub() Grupos_Adicionados.Add(Grupo))
             Dim Encontrado = Grupos.FirstOrDefault(Function(G) G.Ordem = Grupo.Ordem)
-            If Encontrado IsNot Nothing Then Classe_Adicionar_Funcionarios.Executar_Na_Tela(Sub() Grupos.Remove(Encontrado))
+            If Encontrado IsNot Nothing Then Classe_Adicionar_Funcionarios.Executar_Na_Tela(_Contexto_Tela, Sub() Grupos.Remove(Encontrado))
         Next
     End Sub
 
@@ -66,8 +68,8 @@ Public Class Classe_Adicionar_Grupos
     Public Sub Remover_Lista(Todos As Boolean, Optional Itens As IEnumerable(Of Grupos_Funcionarios_Detalhe) = Nothing)
         Dim Remover = If(Todos OrElse Itens Is Nothing, Grupos_Adicionados.ToList(), Itens.ToList())
         For Each Grupo In Remover
-            Classe_Adicionar_Funcionarios.Executar_Na_Tela(Sub() Grupos_Adicionados.Remove(Grupo))
-            If Not Grupos.Any(Function(G) G.Ordem = Grupo.Ordem) Then Classe_Adicionar_Funcionarios.Executar_Na_Tela(Sub() Grupos.Add(Grupo))
+            Classe_Adicionar_Funcionarios.Executar_Na_Tela(_Contexto_Tela, Sub() Grupos_Adicionados.Remove(Grupo))
+            If Not Grupos.Any(Function(G) G.Ordem = Grupo.Ordem) Then Classe_Adicionar_Funcionarios.Executar_Na_Tela(_Contexto_Tela, Sub() Grupos.Add(Grupo))
         Next
     End Sub
 
