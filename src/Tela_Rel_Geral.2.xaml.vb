@@ -4,7 +4,7 @@ Imports System.ComponentModel
 ''' Report screen that raises PropertyChanged so bindings can observe its properties.
 ''' </summary>
 Public Class Tela_Rel_Geral
-    Inherits JaltaRioTela_Acoplavel
+    Inherits JaltaRioControls.JaltaRioTela_Acoplavel
     Implements INotifyPropertyChanged
 
 
