@@ -444,6 +444,31 @@ Public Class Classe_Mensagens
         End If
     End Sub
 
+    ''' <summary>
+    ''' Deletes the messages of the folder chosen on the manager for the employee chosen, keeping by
+    ''' Quais: 0 none, 1 the newest Quantidade_Mensagens_Manter, 2 those of the last Quantidade_Dias_Manter
+    ''' days, 3 those of the period. False when no option is chosen.
+    ''' </summary>
+    Public Async Function Apagar_Mensagens(Quais As Integer) As Task(Of Boolean)
+        If Quais < 0 OrElse Quais > 3 Then Return False
+        Check_Tudo = Quais = 0
+        Check_Quantidade = Quais = 1
+        Check_Dias = Quais = 2
+        Valida_Campos_Gerenciador()
+        Dim Ordem_Funcionario = CInt(Val(If(Detalhe_Funcionario.Valor_Salvar, 0)))
+        If Ordem_Funcionario = 0 Then Throw New Campo_Obrigatorio_Branco("Funcionário")
+        Dim Pasta = Selecionado_Lista_Pastas.Pasta
+        Pasta_Atual = Pasta
+        Dim Mensagens As List(Of View_Mensagens)
+        Using Contexto = Novo_Contexto()
+            Mensagens = Contexto.Set(Of View_Mensagens)().Include("View_Mensagens_Funcionarios").AsNoTracking().
+                Where(Function(M) M.View_Mensagens_Funcionarios.Any(Function(C) C.Ordem_Funcionario = Ordem_Funcionario AndAlso C.Pasta = Pasta)).ToList()
+        End Using
+        Await Exclui_Mensagens_Gerenciador(Mensagens, Ordem_Funcionario)
+        Pesquisar_Pastas_Funcionario_Gerenciador(Ordem_Funcionario)
+        Return True
+    End Function
+
     ''' <summary>Deletes the employee's copies of the listed messages (the folder's) that are not kept.</summary>
     Public Function Exclui_Mensagens_Gerenciador(Mensagens As IEnumerable, Ordem_Funcionario As Integer) As Task
         Dim Lista = Mensagens.Cast(Of View_Mensagens)().ToList()

@@ -481,6 +481,19 @@ Public Class Classe_Layout_Impressao
     End Sub
 
     ''' <summary>
+    ''' Reads a layout file of any kind as a new layout. A thermal label layout (Formato_Folha "T")
+    ''' needs the Label module: without its licence the layout is dropped and Licensa_InvalidaException raised.
+    ''' </summary>
+    Public Function Importar_Arquivo(Caminho As String) As Task
+        Importa_Arquivo(Caminho, "")
+        If Linha.Formato_Folha = "T" AndAlso Not Possui_Licenca_Label() Then
+            Limpa_Dados(False)
+            Throw New S9_Excecao.Excecoes.Gerais.Licensa_InvalidaException("O módulo Label é necessário para importar layouts de etiquetas térmicas.")
+        End If
+        Return Task.CompletedTask
+    End Function
+
+    ''' <summary>
     ''' Reads a layout file of the earlier version as a new layout, 20 mm higher and wider, so the
     ''' fields can be placed and the layout resized afterwards.
     ''' </summary>
