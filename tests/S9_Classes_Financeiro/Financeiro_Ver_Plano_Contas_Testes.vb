@@ -1,0 +1,26 @@
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports Xunit
+
+Public Class Financeiro_Ver_Plano_Contas_Testes
+
+    <Fact>
+    Public Sub Arvore_Do_Plano_Mostra_Os_Niveis_E_A_Busca_Guarda_Os_Pais()
+        Dim Receitas As New Plano_Contas1 With {.Ordem = 1, .Codigo = "1", .Nome = "Receitas"}
+        Dim Despesas As New Plano_Contas1 With {.Ordem = 2, .Codigo = "2", .Nome = "Despesas"}
+        Dim Vendas As New Plano_Contas2 With {.Ordem = 10, .Codigo = "11", .Nome = "Vendas", .Ordem_Plano_Contas1 = 1}
+        Dim Fixas As New Plano_Contas2 With {.Ordem = 20, .Codigo = "21", .Nome = "Fixas", .Ordem_Plano_Contas1 = 2}
+        Dim Nivel3 = {New Plano_Contas3 With {.Ordem = 100, .Codigo = "111", .Nome = "Vendas à vista", .Ordem_Plano_Contas2 = 10},
+                      New Plano_Contas3 With {.Ordem = 200, .Codigo = "211", .Nome = "Aluguel", .Ordem_Plano_Contas2 = 20},
+                      New Plano_Contas3 With {.Ordem = 201, .Codigo = "212", .Nome = "Energia", .Ordem_Plano_Contas2 = 20}}
+
+        Dim Arvore = Classe_Ver_Plano_Contas.Montar({Despesas, Receitas}, {Vendas, Fixas}, Nivel3)
+        Assert.Equal({"Receitas", "Despesas"}, Arvore.Select(Function(N) N.Nome).ToArray())
+        Assert.Equal(2, Arvore(1).Plano_Contas_Filhos(0).Plano_Contas_Filhos.Count)
+
+        Dim Busca = Classe_Ver_Plano_Contas.Montar({Despesas, Receitas}, {Vendas, Fixas}, Nivel3, "energia")
+        Assert.Equal("Despesas", Busca.Single().Nome)
+        Assert.Equal("Energia", Busca.Single().Plano_Contas_Filhos.Single().Plano_Contas_Filhos.Single().Nome)
+    End Sub
+
+End Class
