@@ -427,7 +427,39 @@ Partial Public Class Tela_Cli_For
 
 #End Region
 
+    ''' <summary>Lists the contacts of the current row again.</summary>
+    Private Sub Acha_Contato()
+        Me._Controlador_Cli_For.Acha_Contatos(True)
+    End Sub
+
+    ''' <summary>Reads the photo of the register Ordem.</summary>
+    Private Sub Localizar_Foto(Ordem As Integer)
+        Me._Controlador_Cli_For.Controlador_Fotos.Acha_Foto_CliFor(Ordem)
+    End Sub
+
+    ''' <summary>Reads what belongs to the row just found (contacts made, photo) for its Ordem.</summary>
+    Private Sub Cli_For_Sincronizar_Dados_Secundarios()
+        If Me._Controlador_Cli_For.Linha Is Nothing Then Exit Sub
+        Me._Controlador_Cli_For.Controlador_Efetuados.Pesquisar(Me._Controlador_Cli_For.Linha.Ordem, True)
+        Me.Localizar_Foto(Me._Controlador_Cli_For.Linha.Ordem)
+    End Sub
+
+    ''' <summary>The menu of the register opens once a saved row is shown.</summary>
+    Private Sub Carrega_Menus()
+        If Me._Controlador_Cli_For.Linha IsNot Nothing AndAlso Me._Controlador_Cli_For.Linha.Ordem > 0 Then Me.Libera_Menu()
+    End Sub
+
+    ''' <summary>The documents screen closed: focus comes back to the register.</summary>
+    Private Sub Fechou_TelaDocumentos()
+        Me.B_Novo.Focus()
+    End Sub
+
 #Region "Acha Mala"
+
+    ''' <summary>Lists the mailing groups of the current row again.</summary>
+    Private Sub Acha_Mala()
+        Me._Controlador_Cli_For.Acha_Mala_Direta(True)
+    End Sub
 
     Private Async Sub Acha_Mala_Direta()
 

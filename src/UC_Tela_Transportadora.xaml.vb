@@ -170,7 +170,7 @@ Public Class UC_Tela_Transportadora
             ' Acha1 runs on a pool thread, so UI work started from it has to go through
             ' Dispatcher.BeginInvoke.
             Await Task.Run(Sub()
-                               Localizou = Controlador.Acha1(Procura_Codigo, Usar_Ordem, True)
+                               Localizou = Controlador.Acha1(If(Procura_Codigo = 0, Valor_Localizar, Procura_Codigo), Usar_Ordem, True)
 
                                If Localizou = False Then
                                    Dispatcher.BeginInvoke(Sub()
@@ -316,7 +316,7 @@ Public Class UC_Tela_Transportadora
             ' The state whose Ordem equals Cod_Estado_Excluir is removed from the copied child
             ' states. When none matches, all states are kept.
             Dim cond As Predicate(Of S9_Classe_Dados.Frete_Estado) = Function(Estados As Frete_Estado) (Estados.Ordem = Transportadora(0).Cod_Estado_Excluir)
-            Dim Elemento_Selecionado As Frete_Estado = _Controlador.Frete_Estado.FirstOrDefault(cond)
+            Dim Elemento_Selecionado As Frete_Estado = _Controlador.Frete_Estado.Find(cond)
 
             If Not Elemento_Selecionado Is Nothing Then
                 _Controlador.Apagar_Linha_Filho(_Controlador.Linha.Frete_Estado, Elemento_Selecionado)
@@ -742,7 +742,7 @@ Public Class UC_Tela_Transportadora
                                    'Setando para os Estados o que estava gravado no registro
                                    For Each item As Classe_Frete_Transportadora.Classe_Estados_Inserir_Load In _Controlador.Estados_Inserir
                                        Dim cond As Predicate(Of S9_Classe_Dados.Frete_Estado) = Function(Estados As Frete_Estado) (Estados.Ordem = item.Cod_Estado)
-                                       Dim elemento_selecionado As Frete_Estado = _Controlador.Frete_Estado.FirstOrDefault(cond)
+                                       Dim elemento_selecionado As Frete_Estado = _Controlador.Frete_Estado.Find(cond)
                                    Next
 
                                End Sub)
