@@ -85,6 +85,7 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Escritorio, "Configuração de Fontes", "Configuracao_Fontes", Function() New Tela_Configuracao_Fontes)
         Entrada(Menu_Principal.Escritorio, "Informações do Sistema e Banco de Dados", "Informacoes_Sistema_BD", Function() New Tela_Informacoes_Sistema_BD)
         Entrada(Menu_Principal.Escritorio, "Configuração Expressa", "Configuracao_Expressa", Function() New Tela_Configuracao_Expressa)
+        Entrada(Menu_Principal.Escritorio, "Layouts de Impressão - Busca", "Layout_Configuravel", Function() New Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Layout_Impressao, S9_Classe_Dados.Layout_Impressao, S9_Classes.Classe_Layout_Impressao, PrintLayoutScreen)("Layouts de Impressão - Busca", {"Busca_Simples"}, "Estilo_Expander_Busca_Escritorio", "Estilo_Borda_Externa_Escritorio", "Nome", New Tela_Impressao_Configuravel_Busca_Filtro, Nothing, Nothing, False, False, Nothing, "", "Últimos Acessados", Nothing, True, Nothing, False, Ambiente.Versao_Shop.Normal))
 
         Menu_Principal.Items.Add(SubMenu_Relatorios)
         Entrada(SubMenu_Relatorios, "Plano de Contas", "Relatorio_Plano_Contas", Function() New Tela_Rel_Plano_Contas)
