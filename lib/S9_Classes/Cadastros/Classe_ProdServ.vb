@@ -520,6 +520,23 @@ Public Class Classe_ProdServ
             Return Linha IsNot Nothing AndAlso Linha.Ordem <> 0 AndAlso Classe_ProdServ_Estoque.Estoque_Inicializado(Linha.Ordem)
         End Get
     End Property
+
+    ''' <summary>Whether a grid item (size and colour) of another product already uses the code.</summary>
+    Public Function Pesquisar_Codigo_Prod_Repitido_Na_Grade(Codigo As String) As Boolean
+        Dim Texto = If(Codigo, "").Trim()
+        If Texto = "" Then Return False
+        Dim Ordem As Integer? = If(Linha Is Nothing, 0, Linha.Ordem)
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Return Contexto.Set(Of Prod_Serv_Grade)().Any(Function(G) G.Codigo = Texto AndAlso G.Ordem_Prod_Serv <> Ordem)
+        End Using
+    End Function
+
+    ''' <summary>The sizes-and-colours grid of the current product (the grid screen); Inicializa_Grade reads it again.</summary>
+    Public ReadOnly Property Controlador_Grade As Classe_ProdServ_Grade
+
+    Public Sub Inicializa_Grade()
+        _Controlador_Grade = New Classe_ProdServ_Grade(If(Linha Is Nothing, 0, Linha.Ordem), True)
+    End Sub
 #End Region
 
 End Class
