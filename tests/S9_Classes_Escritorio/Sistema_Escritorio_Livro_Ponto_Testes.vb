@@ -16,4 +16,12 @@ Public Class Sistema_Escritorio_Livro_Ponto_Testes
         Assert.Equal("Entrada_Noite", Assert.Throws(Of Campo_Incorreto)(Sub() Classe_Livro_Ponto.Valida_Horarios(Invalido)).Nome_Campo)
     End Sub
 
+    <Fact>
+    Public Sub Senha_Guardada_Protegida_Confere_So_Com_A_Senha_Certa()
+        Dim Guardada = JaltaRio_Funcoes.Extensoes_Criptografia_Shop8.Criptografa_Texto2("ponto123")
+        Assert.True(Classe_Login.Senha_Confere(Guardada, "ponto123"))
+        Assert.False(Classe_Login.Senha_Confere(Guardada, "ponto124"))
+        Assert.False(Classe_Login.Senha_Confere("", "ponto123"))
+    End Sub
+
 End Class

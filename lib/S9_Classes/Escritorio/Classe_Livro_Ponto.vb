@@ -1,5 +1,3 @@
-Imports System.Security.Cryptography
-Imports System.Text
 Imports S9_Ambiente
 Imports S9_Classe_Dados
 Imports S9_Excecao.Excecoes.Validacao
@@ -119,19 +117,8 @@ Public Class Classe_Livro_Ponto
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
             Guardada = Contexto.Set(Of Funcionarios)().Where(Function(F) F.Ordem = Ordem).Select(Function(F) F.Senha).FirstOrDefault()
         End Using
-        If Not Senha_Confere(Guardada, Senha) Then Throw New Campo_Incorreto("Senha", "Senha incorreta.")
+        If Not Classe_Login.Senha_Confere(Guardada, Senha) Then Throw New Campo_Incorreto("Senha", "Senha incorreta.")
     End Sub
-
-    ''' <summary>Passwords are stored protected by the machine (as the password screens store them).</summary>
-    Private Shared Function Senha_Confere(Guardada As String, Informada As String) As Boolean
-        If String.IsNullOrEmpty(Guardada) Then Return False
-        Try
-            Dim Aberta = ProtectedData.Unprotect(Convert.FromBase64String(Guardada), Nothing, DataProtectionScope.LocalMachine)
-            Return Encoding.UTF8.GetString(Aberta) = Informada
-        Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is CryptographicException
-            Return False
-        End Try
-    End Function
 
     ''' <summary>Reads the employee's row of the day of Linha.Data (a new one when he has not clocked that day).</summary>
     Public Overrides Sub Pesquisar()
