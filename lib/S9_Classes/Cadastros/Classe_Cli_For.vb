@@ -233,6 +233,45 @@ Public Class Classe_Cli_For
         Return Valor
     End Function
 
+    Private _Data_Ultima_Compra As Date?
+    Private _Valor_Ultima_Compra As Decimal
+
+    ''' <summary>The date of the row's last purchase (Preenche_Dados_Ultima_Compra; Nothing when it has none).</summary>
+    Public Property Data_Ultima_Compra As Date?
+        Get
+            Return _Data_Ultima_Compra
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data_Ultima_Compra, value)
+        End Set
+    End Property
+
+    ''' <summary>The total of the row's last purchase.</summary>
+    Public Property Valor_Ultima_Compra As Decimal
+        Get
+            Return _Valor_Ultima_Compra
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Valor_Ultima_Compra, value)
+        End Set
+    End Property
+
+    ''' <summary>Reads the date and total of the row's last sale that was not deleted.</summary>
+    Public Sub Preenche_Dados_Ultima_Compra()
+        Dim Ordem = If(Linha Is Nothing, 0, Linha.Ordem)
+        Dim Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Saida))
+        Dim Ultima As Movimento = Nothing
+        If Ordem <> 0 Then
+            Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+                Ultima = Contexto.Set(Of Movimento)().AsNoTracking().
+                    Where(Function(M) M.Ordem_Cli_For = Ordem AndAlso M.Tipo_Operacao = Saida AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S")).
+                    OrderByDescending(Function(M) M.Data).ThenByDescending(Function(M) M.Ordem).FirstOrDefault()
+            End Using
+        End If
+        Data_Ultima_Compra = If(Ultima Is Nothing, Nothing, Ultima.Data)
+        Valor_Ultima_Compra = If(Ultima Is Nothing, 0, Ultima.Preco_Final_Somado)
+    End Sub
+
     ''' <summary>The city typed for the main address, checked by VerificaCidadeCadastrada.</summary>
     Public Property Cidade As String
 
