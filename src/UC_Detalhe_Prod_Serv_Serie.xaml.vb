@@ -106,6 +106,21 @@ Partial Public Class UC_Detalhe_Prod_Serv_Serie
 
     End Sub
 
+    ''' <summary>
+    ''' The magnifier of the series field searches the series of the item's product in the current
+    ''' branch, from the typed text; the one chosen is added to the item (_Tela_Pesquisa_Selecionou_Entidade).
+    ''' </summary>
+    Private Sub TextBox_Serie_Clicou_Lupa(sender As Object, e As RoutedEventArgs)
+        If _Pesquisando Then Exit Sub
+        _Pesquisando = True
+        Dim Ordem_Prod_Serv As Integer = CInt(If(Movimento_Item.Linha_Banco_Dados.Ordem_Prod_Serv, 0))
+        Dim Ordem_Filial As Integer = Filial_Atual.Instancia.Ordem
+        _Tela_Pesquisa = New Tela_Busca_Basicos(Of View_Prod_Serv_Series, View_Prod_Serv_Series)(
+            Me.Tela_Raiz, Me.Tela_Em_Si, "Séries - Busca", TextBox_Serie, Nothing, TextBox_Serie.Text, Nothing,
+            Function(S) S.Ordem_Prod_Serv = Ordem_Prod_Serv And S.Ordem_Filial = Ordem_Filial,
+            {"Serie"}, "Serie", {"Serie"})
+    End Sub
+
     Private Sub _Tela_Pesquisa_Fechou_Janela() Handles _Tela_Pesquisa.Fechou_Janela
 
         _Pesquisando = False

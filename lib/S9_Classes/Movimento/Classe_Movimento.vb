@@ -112,6 +112,45 @@ Public MustInherit Class Classe_Movimento
         End Get
     End Property
 
+    Private _Controlador_Operador As Classe_Funcionarios
+
+    ''' <summary>The employee entering the movement: the current user, until Troca_Operador names another.</summary>
+    Public ReadOnly Property Controlador_Operador As Classe_Funcionarios
+        Get
+            If _Controlador_Operador Is Nothing Then
+                _Controlador_Operador = New Classe_Funcionarios
+                Dim Usuario = Ambiente.Usuario_Atual.Instancia
+                If Usuario Is Nothing OrElse Not _Controlador_Operador.Acha1(CLng(Usuario.Ordem)) Then _Controlador_Operador.Nova_Linha()
+            End If
+            Return _Controlador_Operador
+        End Get
+    End Property
+
+    ''' <summary>Makes the employee of key Ordem the one entering the movement.</summary>
+    Public Sub Troca_Operador(Ordem As Integer)
+        If Not Controlador_Operador.Acha1(Ordem) Then Throw New Campo_Incorreto("Operador", "Funcionário não encontrado.")
+    End Sub
+
+    ''' <summary>Makes the employee of key Ordem the movement's first seller (the items entered next take him).</summary>
+    Public Sub Troca_Vendedor1(Ordem As Integer)
+        If Not Controlador_Vendedor_1.Acha1(Ordem) Then Throw New Campo_Incorreto("Vendedor 1", "Funcionário não encontrado.")
+        Linha.Ordem_Vendedor1 = Ordem
+        Movimento_Alterado = True
+    End Sub
+
+    ''' <summary>Makes the employee of key Ordem the movement's second seller.</summary>
+    Public Sub Troca_Vendedor2(Ordem As Integer)
+        If Not Controlador_Vendedor_2.Acha1(Ordem) Then Throw New Campo_Incorreto("Vendedor 2", "Funcionário não encontrado.")
+        Linha.Ordem_Vendedor2 = Ordem
+        Movimento_Alterado = True
+    End Sub
+
+    ''' <summary>Makes the customer/supplier of key Ordem the movement's commissioned person (the items entered next take him).</summary>
+    Public Sub Troca_Comissionado(Ordem As Integer)
+        If Not Controlador_Comissionado.Acha1_Movimento_Ordem(Ordem) Then Throw New Campo_Incorreto("Comissionado", "Comissionado não encontrado.")
+        Movimento_Alterado = True
+    End Sub
+
     ''' <summary>The fiscal documents issued for the movement.</summary>
     Public ReadOnly Property Controlador_Documentos_Fiscais As Classe_Movimento_Documentos_Fiscais
         Get

@@ -308,7 +308,11 @@ Public MustInherit Class Classe_Movimento_Item
 #Region "Banco de dados"
     ''' <summary>Reads the items of the movement (Controlador_Movimento.Linha) in line order.</summary>
     Public Sub Pesquisar()
-        Dim Ordem_Movimento = _Controlador_Movimento.Linha.Ordem
+        Pesquisar(_Controlador_Movimento.Linha.Ordem)
+    End Sub
+
+    ''' <summary>Reads the items of the movement of key Ordem_Movimento (a movement chosen in a search) in line order.</summary>
+    Public Sub Pesquisar(Ordem_Movimento As Integer)
         Dim Linhas = _Controlador_Movimento.Contexto_Linha.Set(Of View_Movimento_Prod_Serv)().
                         Where(Function(P) P.Ordem_Movimento = Ordem_Movimento).
                         OrderBy(Function(P) P.Numero_Linha).ToList

@@ -1,0 +1,11 @@
+''' <summary>
+''' One return of a simple exchange: the entry movement (a customer return) of the items the
+''' customer gives back with the same referenced document, written with the sale of the exchange.
+''' </summary>
+Public Class Classe_Entrada_Tela_Troca_Simplificada
+    Inherits Classe_Movimento_Entrada_Tela_Entrada
+
+    ''' <summary>The return was confirmed with the sale (it is not offered again as a pending one).</summary>
+    Public Property Confirmado As Boolean
+
+End Class
