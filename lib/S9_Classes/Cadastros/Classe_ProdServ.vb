@@ -485,6 +485,9 @@ Public Class Classe_ProdServ
             _Controlador_Fotos.Ordem_Prod_Serv = Linha.Ordem
             _Controlador_Fotos.Gravar_Fotos()
         End If
+        If _Controlador_Fornecedor IsNot Nothing AndAlso (_Controlador_Fornecedor.Ordem_Prod_Serv = 0 OrElse _Controlador_Fornecedor.Ordem_Prod_Serv = Linha.Ordem) Then
+            _Controlador_Fornecedor.Gravar(Linha.Ordem)
+        End If
     End Sub
 #End Region
 
@@ -537,6 +540,17 @@ Public Class Classe_ProdServ
     Public Sub Inicializa_Grade()
         _Controlador_Grade = New Classe_ProdServ_Grade(If(Linha Is Nothing, 0, Linha.Ordem), True)
     End Sub
+
+    Private _Controlador_Fornecedor As Classe_ProdServ_Fornecedores
+
+    ''' <summary>The suppliers of the current product, read when first asked for them and written with it.</summary>
+    Public ReadOnly Property Controlador_Fornecedor As Classe_ProdServ_Fornecedores
+        Get
+            Dim Ordem = If(Linha Is Nothing, 0, Linha.Ordem)
+            If _Controlador_Fornecedor Is Nothing OrElse _Controlador_Fornecedor.Ordem_Prod_Serv <> Ordem Then _Controlador_Fornecedor = New Classe_ProdServ_Fornecedores(Ordem)
+            Return _Controlador_Fornecedor
+        End Get
+    End Property
 #End Region
 
 End Class
