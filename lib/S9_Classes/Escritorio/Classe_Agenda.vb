@@ -25,6 +25,15 @@ Public Class Classe_Agenda
     ''' <summary>The area of the entry.</summary>
     Public ReadOnly Property Detalhe_Areas As New Detalhes_Sub_Tabela(Of Agenda_Areas, Agenda)(S9DbContext.Conexao, "Codigo", "Nome", "Ordem")
 
+    Private _Controlador_Filtro_Agenda As Classe_Agenda_Filtros
+    ''' <summary>The search filter (the area), kept per user.</summary>
+    Public ReadOnly Property Controlador_Filtro_Agenda As Classe_Agenda_Filtros
+        Get
+            If _Controlador_Filtro_Agenda Is Nothing Then _Controlador_Filtro_Agenda = New Classe_Agenda_Filtros
+            Return _Controlador_Filtro_Agenda
+        End Get
+    End Property
+
     ''' <summary>The people to talk to of the entry.</summary>
     Public ReadOnly Property Controlador_Contatos As New Classe_Agenda_Contatos
 
@@ -41,6 +50,8 @@ Public Class Classe_Agenda
         Dim Permitidos = Contexto_Pesquisa.Set(Of View_Agenda_Funcionarios)().Where(Function(P) P.Ordem_Funcionario = Usuario).Select(Function(P) P.Ordem_Pai)
         Dim Consulta = Contexto_Pesquisa.Set(Of Agenda)().Where(Function(A) A.Ordem_Funcionario = Usuario OrElse Permitidos.Contains(A.Ordem))
         If _Texto <> "" Then Consulta = Consulta.Where(Function(A) A.Nome.Contains(_Texto))
+        Dim Area = Controlador_Filtro_Agenda.Ordem_Area
+        If Area <> 0 Then Consulta = Consulta.Where(Function(A) A.Ordem_Area = Area)
         Return Consulta.OrderBy(Function(A) A.Nome)
     End Function
 
@@ -52,6 +63,12 @@ Public Class Classe_Agenda
             Controlador_Contatos.Pesquisar(Linha.Ordem)
         End If
         Return Achou
+    End Function
+
+    ''' <summary>Reads the entry of that Ordem (the agenda has no code of its own); Volta_Primeira_Aba is the screen's concern.</summary>
+    Public Overloads Function Acha1(Valor_Localizar As Object, Volta_Primeira_Aba As Boolean, Usar_Ordem As Boolean) As Boolean
+        If Valor_Localizar Is Nothing OrElse Not IsNumeric(Valor_Localizar) Then Return False
+        Return Acha1(CLng(Valor_Localizar))
     End Function
 
     Public Overrides Sub Nova_Linha()
