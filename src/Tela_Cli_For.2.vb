@@ -214,9 +214,9 @@ Partial Public Class Tela_Cli_For
             ' list shows it without a reload. Only the first matching item is updated.
             If _Controlador_Cli_For.Linha.Ordem > 0 AndAlso
                 _Controlador_Cli_For.Lista IsNot Nothing AndAlso
-                _Controlador_Cli_For.Lista.Where(Function(lista) DirectCast(lista, Cli_For).Ordem = _Controlador_Cli_For.Linha.Ordem).Count > 0 Then
+                _Controlador_Cli_For.Lista.Cast(Of Object)().Where(Function(lista) DirectCast(lista, Cli_For).Ordem = _Controlador_Cli_For.Linha.Ordem).Count > 0 Then
 
-                Dim itens_atualizar = _Controlador_Cli_For.Lista.Where(Function(lista) DirectCast(lista, Cli_For).Ordem = _Controlador_Cli_For.Linha.Ordem)
+                Dim itens_atualizar = _Controlador_Cli_For.Lista.Cast(Of Object)().Where(Function(lista) DirectCast(lista, Cli_For).Ordem = _Controlador_Cli_For.Linha.Ordem)
 
                 DirectCast(itens_atualizar(0), Cli_For).Nome = _Controlador_Cli_For.Linha.Nome
             End If

@@ -109,7 +109,7 @@ Public Class UC_Cli_For_Cobranca
 
         ' The bank account screen is blocked while the database is offline.
         If Banco_Dados.Base_OffLine Then
-            Exibir(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Atenção", "Não é permitido acessar essa tela no modo offline.", , , False, , Tamanhos_Dialogo_Modal.Dialogo_600x300, , Adicionar_Conta_Bancaria,
+            Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Atenção", "Não é permitido acessar essa tela no modo offline.", , , False, , Tamanhos_Dialogo_Modal.Dialogo_600x300, , Adicionar_Conta_Bancaria,
                    , , , , True, False)
         Else
             Dim tela As New Tela_Contas_Bancarias
