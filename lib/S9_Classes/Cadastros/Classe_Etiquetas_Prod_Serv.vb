@@ -1,5 +1,6 @@
 Imports S9_Ambiente
 Imports S9_Classe_Dados
+Imports S9_Utilitarios_Dados
 
 ''' <summary>
 ''' The product labels waiting to be printed (table Etiquetas_Pendentes) of the branch: the label printing screen
@@ -12,11 +13,14 @@ Public Class Classe_Etiquetas_Prod_Serv
         MyBase.New(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
     End Sub
 
-    ''' <summary>The labels waiting in the current branch, by product.</summary>
+    ''' <summary>The labels waiting in the current branch, by product, as the list shows them.</summary>
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
         Dim Filial As Integer = Ambiente.Filial_Atual.Instancia.Ordem
         Return Contexto_Pesquisa.Set(Of Etiquetas_Pendentes)().Where(Function(E) E.Ordem_Filial = Filial).
-            OrderBy(Function(E) E.Prod_Serv_Nome).ThenBy(Function(E) E.Ordem)
+            OrderBy(Function(E) E.Prod_Serv_Nome).ThenBy(Function(E) E.Ordem).
+            Select(Function(E) New Etiquetas_Pendentes_Grid With {.Ordem = E.Ordem, .Prod_Serv_Codigo = E.Prod_Serv_Codigo, .Prod_Serv_Nome = E.Prod_Serv_Nome,
+                                                                 .Cor_Codigo = E.Cor_Codigo, .Cor_Nome = E.Cor_Nome, .Tamanho_Codigo = E.Tamanho_Codigo, .Tamanho_Nome = E.Tamanho_Nome,
+                                                                 .Lote = E.Lote, .Quantidade = E.Quantidade, .Filial_Codigo = E.Filial_Codigo, .Filial_Nome = E.Filial_Nome})
     End Function
 
     ''' <summary>
@@ -58,5 +62,39 @@ Public Class Classe_Etiquetas_Prod_Serv
                 .Prod_Serv_Nome = G.First().Nome,
                 .Quantidade = G.Sum(Function(I) I.Quantidade)}).ToList()
     End Function
+
+#Region "Tela de etiquetas"
+    ''' <summary>The employee whose labels are kept and printed.</summary>
+    Public ReadOnly Property Detalhe_Funcionario As New Detalhes_Sub_Tabela(Of Funcionarios)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+    ''' <summary>The customer or supplier a label is made for.</summary>
+    Public ReadOnly Property Detalhe_Cli_For As New Detalhes_Sub_Tabela(Of Cli_For)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+    ''' <summary>The branch, class, subclass, group and family of the products whose labels are made from stock.</summary>
+    Public ReadOnly Property Detalhe_Filiais As New Detalhes_Sub_Tabela(Of Filiais)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+    Public ReadOnly Property Detalhe_Classes As New Detalhes_Sub_Tabela(Of Classes)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+    Public ReadOnly Property Detalhe_Subclasses As New Detalhes_Sub_Tabela(Of Subclasses)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+    Public ReadOnly Property Detalhe_Grupos As New Detalhes_Sub_Tabela(Of Grupos)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+    Public ReadOnly Property Detalhe_Familias As New Detalhes_Sub_Tabela(Of Familias)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+
+    ''' <summary>The label of the list being edited or removed (Acha1 reads it).</summary>
+    Public Property Item_Selecionado As Etiquetas_Pendentes_Grid
+
+    ''' <summary>Reads the label of Item_Selecionado into Linha.</summary>
+    Public Overloads Function Acha1() As Boolean
+        If Item_Selecionado Is Nothing Then Return False
+        Return Acha1(Item_Selecionado.Ordem)
+    End Function
+
+    ''' <summary>Deletes every label waiting in the current branch for the employee of Detalhe_Funcionario (all when none).</summary>
+    Public Sub Apagar_Lista()
+        Dim Filial As Integer = Ambiente.Filial_Atual.Instancia.Ordem
+        Dim Funcionario = If(IsNumeric(Detalhe_Funcionario.Valor_Salvar), CInt(Detalhe_Funcionario.Valor_Salvar), 0)
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Apagar = Contexto.Set(Of Etiquetas_Pendentes)().Where(Function(E) E.Ordem_Filial = Filial AndAlso (Funcionario = 0 OrElse E.Ordem_Funcionario = Funcionario)).ToList()
+            Contexto.Set(Of Etiquetas_Pendentes)().RemoveRange(Apagar)
+            Salvar(Contexto, True)
+        End Using
+        Pesquisar()
+    End Sub
+#End Region
 
 End Class
