@@ -99,6 +99,16 @@ Public Class Documentos
         End Set
     End Property
 
+    Private _Ordem_Prod_Serv As Integer
+    Public Property Ordem_Prod_Serv As Integer
+        Get
+            Return _Ordem_Prod_Serv
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Prod_Serv, value)
+        End Set
+    End Property
+
     Private _Ordem_Funcionario As Integer
     Public Property Ordem_Funcionario As Integer
         Get

@@ -57,6 +57,10 @@ Public Class Classe_Documentos
             Dim Movimento = Filtro.Ordem_Movimento
             Consulta = Consulta.Where(Function(D) D.Ordem_Movimento = Movimento)
         End If
+        If Filtro.Ordem_Prod_Serv <> 0 Then
+            Dim Prod_Serv = Filtro.Ordem_Prod_Serv
+            Consulta = Consulta.Where(Function(D) D.Ordem_Prod_Serv = Prod_Serv)
+        End If
         If Filtro.Ordem_Area <> 0 Then
             Dim Area = Filtro.Ordem_Area
             Consulta = Consulta.Where(Function(D) D.Ordem_Area = Area)
@@ -84,11 +88,12 @@ Public Class Classe_Documentos
 
 #Region "Gravação"
 
-    ''' <summary>A new document is attached to what the filter names (the customer / supplier or movement open).</summary>
+    ''' <summary>A new document is attached to what the filter names (the customer / supplier, movement or product open).</summary>
     Public Overrides Sub Nova_Linha()
         MyBase.Nova_Linha()
         Linha.Ordem_Cli_For = Controlador_Filtro.Ordem_Cli_For
         Linha.Ordem_Movimento = Controlador_Filtro.Ordem_Movimento
+        Linha.Ordem_Prod_Serv = Controlador_Filtro.Ordem_Prod_Serv
         Linha.Tipo = "Outros"
         Detalhe_Documento_Area.Valor_Salvar = Nothing
     End Sub

@@ -26,6 +26,8 @@ Public Class Classe_Documentos_Filtros
     ''' <summary>The customer / supplier or movement whose documents are listed (0: any).</summary>
     Public Property Ordem_Cli_For As Integer
     Public Property Ordem_Movimento As Integer
+    ''' <summary>The product whose documents are listed (0: any).</summary>
+    Public Property Ordem_Prod_Serv As Integer
 
     Public ReadOnly Property Detalhe_Area As New Detalhes_Sub_Tabela(Of Documentos_Areas)(S9DbContext.Conexao, "Codigo", "Nome", "Ordem")
 

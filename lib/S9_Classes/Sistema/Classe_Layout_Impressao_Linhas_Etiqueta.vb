@@ -19,6 +19,23 @@ Public Class Classe_Layout_Impressao_Linhas_Etiqueta
                          OrderBy(Function(L) L.Linha), 1, Atualizar:=True)
     End Sub
 
+    ''' <summary>Deletes the line's font from the layout and from the list shown.</summary>
+    Public Sub Remover_Item(Item As Layout_Impressao_Linhas_Etiqueta)
+        If Item Is Nothing Then Exit Sub
+        If Item.Ordem <> 0 Then
+            Dim Ordem = Item.Ordem
+            Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+                Contexto.Set(Of Layout_Impressao_Linhas_Etiqueta)().RemoveRange(Contexto.Set(Of Layout_Impressao_Linhas_Etiqueta)().Where(Function(L) L.Ordem = Ordem))
+                Contexto.SaveChanges()
+            End Using
+        End If
+        If Lista IsNot Nothing AndAlso Lista.Contains(Item) Then
+            Dim Restantes = Lista.Cast(Of Layout_Impressao_Linhas_Etiqueta)().Where(Function(L) L IsNot Item).ToList()
+            Inicia_Lista_Nao_Editavel(Restantes)
+        End If
+        If Linha Is Item Then Linha = Nothing
+    End Sub
+
     ''' <summary>The line number and the size are required.</summary>
     Public Sub Valida_Campos()
         If Linha Is Nothing OrElse Linha.Linha <= 0 Then Throw New Campo_Obrigatorio_Branco("Linha")
