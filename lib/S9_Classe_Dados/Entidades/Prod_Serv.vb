@@ -421,4 +421,14 @@ Public Class Prod_Serv
         End Get
     End Property
 
+    Private _Ordem_Mensagem_Nota As Integer
+    Public Property Ordem_Mensagem_Nota As Integer
+        Get
+            Return _Ordem_Mensagem_Nota
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Mensagem_Nota, value)
+        End Set
+    End Property
+
 End Class

@@ -254,6 +254,16 @@ Public Class Classe_ProdServ
             Return _Detalhe_Unidade_Venda
         End Get
     End Property
+
+    Private _Detalhe_Mensagens_Nota As Detalhes_Sub_Tabela(Of Mensagens_Nota)
+
+    ''' <summary>The message printed on the invoice of the item.</summary>
+    Public ReadOnly Property Detalhe_Mensagens_Nota As Detalhes_Sub_Tabela(Of Mensagens_Nota)
+        Get
+            If _Detalhe_Mensagens_Nota Is Nothing Then _Detalhe_Mensagens_Nota = New Detalhes_Sub_Tabela(Of Mensagens_Nota)(Conexao, "Codigo", "Nome", "Ordem")
+            Return _Detalhe_Mensagens_Nota
+        End Get
+    End Property
 #End Region
 
 #Region "Leitura e gravação"
@@ -326,9 +336,10 @@ Public Class Classe_ProdServ
             Ler_Detalhe(Detalhe_Pesquisa1, Linha.Ordem_Pesquisa1)
             Ler_Detalhe(Detalhe_Pesquisa2, Linha.Ordem_Pesquisa2)
             Ler_Detalhe(Detalhe_Pesquisa3, Linha.Ordem_Pesquisa3)
+            Ler_Detalhe(Detalhe_Mensagens_Nota, Linha.Ordem_Mensagem_Nota)
         End If
         For Each Nome In {"Detalhe_Classe", "Detalhe_Subclasse", "Detalhe_Grupo", "Detalhe_Familia", "Detalhe_Fabricante", "Detalhe_Moeda",
-                          "Detalhe_Unidade_Venda", "Detalhe_Pesquisa1", "Detalhe_Pesquisa2", "Detalhe_Pesquisa3"}
+                          "Detalhe_Unidade_Venda", "Detalhe_Pesquisa1", "Detalhe_Pesquisa2", "Detalhe_Pesquisa3", "Detalhe_Mensagens_Nota"}
             Envia_Propriedade_Alterada(Nome)
         Next
     End Sub
@@ -353,6 +364,7 @@ Public Class Classe_ProdServ
         Linha.Ordem_Pesquisa1 = Ordem_Detalhe(Detalhe_Pesquisa1)
         Linha.Ordem_Pesquisa2 = Ordem_Detalhe(Detalhe_Pesquisa2)
         Linha.Ordem_Pesquisa3 = Ordem_Detalhe(Detalhe_Pesquisa3)
+        Linha.Ordem_Mensagem_Nota = Ordem_Detalhe(Detalhe_Mensagens_Nota)
         Linha.Codigo_Ordenacao = Gera_Ordenacao(Linha.Codigo)
     End Sub
 
