@@ -8,51 +8,11 @@ Imports S9_Ambiente
 ''' line, written to a text file or put in a new e-mail message.
 ''' </summary>
 Public Class Classe_SAT_Extrair_Logs
-    Inherits JaltaRio_Classe_Dados.BindableBase
+    Inherits Classe_SAT_Resposta
 
     Public Const Log_Extraido As String = "15000"
 
-    Private _Codigo_Mensagem_Retorno As String = ""
-    Private _Mensagem_Retorno As String = ""
-    Private _Codigo_Mensagem_SEFAZ As String = ""
-    Private _Mensagem_SEFAZ As String = ""
     Private _Linhas_Log As New List(Of String)
-
-    Public Property Codigo_Mensagem_Retorno As String
-        Get
-            Return _Codigo_Mensagem_Retorno
-        End Get
-        Set(value As String)
-            SetProperty(_Codigo_Mensagem_Retorno, value)
-        End Set
-    End Property
-
-    Public Property Mensagem_Retorno As String
-        Get
-            Return _Mensagem_Retorno
-        End Get
-        Set(value As String)
-            SetProperty(_Mensagem_Retorno, value)
-        End Set
-    End Property
-
-    Public Property Codigo_Mensagem_SEFAZ As String
-        Get
-            Return _Codigo_Mensagem_SEFAZ
-        End Get
-        Set(value As String)
-            SetProperty(_Codigo_Mensagem_SEFAZ, value)
-        End Set
-    End Property
-
-    Public Property Mensagem_SEFAZ As String
-        Get
-            Return _Mensagem_SEFAZ
-        End Get
-        Set(value As String)
-            SetProperty(_Mensagem_SEFAZ, value)
-        End Set
-    End Property
 
     ''' <summary>The lines of the log last extracted.</summary>
     Public Property Linhas_Log As List(Of String)
@@ -66,12 +26,7 @@ Public Class Classe_SAT_Extrair_Logs
 
     ''' <summary>Reads the device's answer: its codes and messages, and the lines of the log when it was extracted.</summary>
     Public Sub Ler_Resposta(Resposta As String)
-        Dim Partes = If(Resposta, "").Split("|"c)
-        Dim Parte = Function(i As Integer) If(Partes.Length > i, Partes(i), "")
-        Codigo_Mensagem_Retorno = Parte(1)
-        Mensagem_Retorno = Parte(2)
-        Codigo_Mensagem_SEFAZ = Parte(3)
-        Mensagem_SEFAZ = Parte(4)
+        Dim Parte = Ler_Codigos(Resposta)
         If Codigo_Mensagem_Retorno <> Log_Extraido Then
             Linhas_Log = New List(Of String)
             Exit Sub

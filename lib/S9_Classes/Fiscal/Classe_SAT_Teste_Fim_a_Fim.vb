@@ -8,50 +8,10 @@ Imports S9_Ambiente
 ''' code 09000 when the test passed); the codes, messages, access key and date of the answer are shown.
 ''' </summary>
 Public Class Classe_SAT_Teste_Fim_a_Fim
-    Inherits JaltaRio_Classe_Dados.BindableBase
+    Inherits Classe_SAT_Resposta
 
-    Private _Codigo_Mensagem_Retorno As String = ""
-    Private _Mensagem_Retorno As String = ""
-    Private _Codigo_Mensagem_SEFAZ As String = ""
-    Private _Mensagem_SEFAZ As String = ""
     Private _Chave_Consulta As String = ""
     Private _Data As String = ""
-
-    Public Property Codigo_Mensagem_Retorno As String
-        Get
-            Return _Codigo_Mensagem_Retorno
-        End Get
-        Set(value As String)
-            SetProperty(_Codigo_Mensagem_Retorno, value)
-        End Set
-    End Property
-
-    Public Property Mensagem_Retorno As String
-        Get
-            Return _Mensagem_Retorno
-        End Get
-        Set(value As String)
-            SetProperty(_Mensagem_Retorno, value)
-        End Set
-    End Property
-
-    Public Property Codigo_Mensagem_SEFAZ As String
-        Get
-            Return _Codigo_Mensagem_SEFAZ
-        End Get
-        Set(value As String)
-            SetProperty(_Codigo_Mensagem_SEFAZ, value)
-        End Set
-    End Property
-
-    Public Property Mensagem_SEFAZ As String
-        Get
-            Return _Mensagem_SEFAZ
-        End Get
-        Set(value As String)
-            SetProperty(_Mensagem_SEFAZ, value)
-        End Set
-    End Property
 
     ''' <summary>The access key of the test CF-e.</summary>
     Public Property Chave_Consulta As String
@@ -75,12 +35,7 @@ Public Class Classe_SAT_Teste_Fim_a_Fim
 
     ''' <summary>Reads the device's answer to the test.</summary>
     Public Sub Ler_Resposta(Resposta As String)
-        Dim Partes = If(Resposta, "").Split("|"c)
-        Dim Parte = Function(i As Integer) If(Partes.Length > i, Partes(i), "")
-        Codigo_Mensagem_Retorno = Parte(1)
-        Mensagem_Retorno = Parte(2)
-        Codigo_Mensagem_SEFAZ = Parte(3)
-        Mensagem_SEFAZ = Parte(4)
+        Dim Parte = Ler_Codigos(Resposta)
         Dim Momento As Date
         Data = If(Date.TryParseExact(Parte(6), "yyyyMMddHHmmss", Nothing, Globalization.DateTimeStyles.None, Momento), Momento.ToString("dd/MM/yyyy HH:mm:ss"), Parte(6))
         Chave_Consulta = Parte(8)
