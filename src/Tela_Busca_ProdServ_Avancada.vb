@@ -596,7 +596,7 @@ Public Class Tela_Busca_ProdServ_Avancada
     ''' empty selection closes the popup.
     ''' </summary>
     Public Sub Exibir_PopUp(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles ListBox_Busca.SelectionChanged
-        Dim Tela_Busca_PopUp = Localiza_Visual_Parent(Of Tela_Busca_Simples(Of S9DbContext, Prod_Serv, Pesquisa_Avancada_Prod_Serv, Classe_ProdServ_Pesquisa_Avancada, Tela_ProdServ))(DirectCast(sender, ListBox), Nothing)
+        Dim Tela_Busca_PopUp = Localiza_Visual_Parent(Of Tela_Busca_Simples(Of S9DbContext, Prod_Serv, Linha_Pesquisa_Avancada_Prod_Serv, Classe_ProdServ_Pesquisa_Avancada, Tela_ProdServ))(DirectCast(sender, ListBox), Nothing)
 
         If (Controlador.Template_Atual = "ProdServ_Consulta_2_Simples") = False Then Exit Sub
 
