@@ -1,5 +1,3 @@
-Imports System.Security.Cryptography
-Imports System.Text
 Imports S9_Classe_Dados
 Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
@@ -30,7 +28,7 @@ Public Class Classe_Liberar_Movimento
         If Not Controlador_Funcionario.Acha1(Ordem) OrElse Controlador_Funcionario.Linha.Inativo Then
             Throw New Campo_Incorreto("Funcionário", "Funcionário não encontrado ou inativo.")
         End If
-        If Not Senha_Confere(Controlador_Funcionario.Linha.Senha, Senha_Funcionario) Then Throw New Campo_Incorreto("Senha", "Senha incorreta.")
+        If Not Classe_Login.Senha_Confere(Controlador_Funcionario.Linha.Senha, Senha_Funcionario) Then Throw New Campo_Incorreto("Senha", "Senha incorreta.")
     End Sub
 
     ''' <summary>
@@ -41,17 +39,6 @@ Public Class Classe_Liberar_Movimento
         Dim Ordem = CInt(If(Detalhe_Funcionario.Valor_Salvar, 0))
         If Todas OrElse String.IsNullOrEmpty(Permissao_Especifica) Then Return New Permissoes(Tela, Ordem).Itens
         Return New Permissoes(Tela, Ordem, Permissao_Especifica).Itens
-    End Function
-
-    ''' <summary>Passwords are stored protected by the machine (as the password screens store them).</summary>
-    Private Shared Function Senha_Confere(Guardada As String, Informada As String) As Boolean
-        If String.IsNullOrEmpty(Guardada) Then Return False
-        Try
-            Dim Aberta = ProtectedData.Unprotect(Convert.FromBase64String(Guardada), Nothing, DataProtectionScope.LocalMachine)
-            Return Encoding.UTF8.GetString(Aberta) = Informada
-        Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is CryptographicException
-            Return False
-        End Try
     End Function
 
 End Class
