@@ -2,7 +2,8 @@ Imports S9_Classe_Dados
 
 ''' <summary>
 ''' The search filters of a register whose rows are active or inactive: active rows (Ativo) and/or inactive rows
-''' (Inativo); with both, neither or Todos_Ativo_Inativo the search reads every row.
+''' (Inativo); with both, neither or Todos_Ativo_Inativo the search reads every row. Also the rows read per page and
+''' whether the text is searched only at the start of the name.
 ''' </summary>
 Public Class Classe_Configuracoes_Filtros_Ativo_Inativo
     Inherits Classe_Configuracoes_Filtros
@@ -35,6 +36,25 @@ Public Class Classe_Configuracoes_Filtros_Ativo_Inativo
         End Get
         Set(value As Boolean)
             Valor_Campo("Todos_Ativo_Inativo") = value
+        End Set
+    End Property
+
+    ''' <summary>Rows read per page of the search (0: the screen's own).</summary>
+    Public Property Registros_Pagina As Integer
+        Get
+            Return Valor_Campo_Tipado("Registros_Pagina", 0)
+        End Get
+        Set(value As Integer)
+            Valor_Campo("Registros_Pagina") = value
+        End Set
+    End Property
+
+    Public Property Buscar_Apenas_Pelo_Inicio As Boolean
+        Get
+            Return Valor_Campo_Tipado("Buscar_Apenas_Pelo_Inicio", False)
+        End Get
+        Set(value As Boolean)
+            Valor_Campo("Buscar_Apenas_Pelo_Inicio") = value
         End Set
     End Property
 

@@ -76,25 +76,6 @@ Public Class Classe_Configuracoes_Filtros_Funcionarios
         End Set
     End Property
 
-    ''' <summary>Rows read per page of the search (0: the screen's own).</summary>
-    Public Property Registros_Pagina As Integer
-        Get
-            Return Valor_Campo_Tipado("Registros_Pagina", 0)
-        End Get
-        Set(value As Integer)
-            Valor_Campo("Registros_Pagina") = value
-        End Set
-    End Property
-
-    Public Property Buscar_Apenas_Pelo_Inicio As Boolean
-        Get
-            Return Valor_Campo_Tipado("Buscar_Apenas_Pelo_Inicio", False)
-        End Get
-        Set(value As Boolean)
-            Valor_Campo("Buscar_Apenas_Pelo_Inicio") = value
-        End Set
-    End Property
-
     ''' <summary>Back to the default filters: every active employee of every branch.</summary>
     Public Sub Limpar_Propriedades()
         Vendedor = False
