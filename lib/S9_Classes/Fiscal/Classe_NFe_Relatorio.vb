@@ -12,36 +12,16 @@ Imports JaltaRio_Classe_Dados
 ''' error of the reading, if any); Abrir_Relatorios prints them.
 ''' </summary>
 Public Class Classe_NFe_Relatorio
-    Inherits BindableBase
+    Inherits Classe_Relatorio_Periodo
 
     Public Event Pesquisa_Concluida As Pesquisa_ConcluidaEventHandler
 
-    Private _Data_Inicial As Date? = New Date(Date.Today.Year, Date.Today.Month, 1)
-    Private _Data_Final As Date? = Date.Today
 
     Public ReadOnly Property Detalhe_Filial As New Detalhes_Sub_Tabela(Of Filiais)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
 
     ''' <summary>The model of the documents of the report.</summary>
     Public Overridable ReadOnly Property Modelo As String = "55"
     Public Overridable ReadOnly Property Titulo As String = "NF-e Emitidas"
-
-    Public Property Data_Inicial As Date?
-        Get
-            Return _Data_Inicial
-        End Get
-        Set(value As Date?)
-            SetProperty(_Data_Inicial, value)
-        End Set
-    End Property
-
-    Public Property Data_Final As Date?
-        Get
-            Return _Data_Final
-        End Get
-        Set(value As Date?)
-            SetProperty(_Data_Final, value)
-        End Set
-    End Property
 
     ''' <summary>The situations printed.</summary>
     Public Property Check_Autorizadas As Boolean = True

@@ -11,11 +11,9 @@ Imports S9_Utilitarios_Dados
 ''' &lt;access key&gt;.xml. Exportar returns how many were written.
 ''' </summary>
 Public Class Classe_SAT_Exportar_XML
-    Inherits JaltaRio_Classe_Dados.BindableBase
+    Inherits Classe_Relatorio_Periodo
 
     Private _Caminho As String = ""
-    Private _Data_Inicial As Date? = New Date(Date.Today.Year, Date.Today.Month, 1)
-    Private _Data_Final As Date? = Date.Today
     Private _Nota_Inicial As Integer
     Private _Nota_Final As Integer
 
@@ -29,24 +27,6 @@ Public Class Classe_SAT_Exportar_XML
         End Get
         Set(value As String)
             SetProperty(_Caminho, value)
-        End Set
-    End Property
-
-    Public Property Data_Inicial As Date?
-        Get
-            Return _Data_Inicial
-        End Get
-        Set(value As Date?)
-            SetProperty(_Data_Inicial, value)
-        End Set
-    End Property
-
-    Public Property Data_Final As Date?
-        Get
-            Return _Data_Final
-        End Get
-        Set(value As Date?)
-            SetProperty(_Data_Final, value)
         End Set
     End Property
 

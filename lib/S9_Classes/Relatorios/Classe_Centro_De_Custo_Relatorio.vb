@@ -12,7 +12,7 @@ Imports JaltaRio_Classe_Dados
 ''' Corporate editions: refused (Campo_Corporate) when the licence does not grant them.
 ''' </summary>
 Public Class Classe_Centro_De_Custo_Relatorio
-    Inherits BindableBase
+    Inherits Classe_Relatorio_Periodo
 
     Public Const Por_Emissao As String = "Emissão"
     Public Const Por_Vencimento As String = "Vencimento"
@@ -22,8 +22,6 @@ Public Class Classe_Centro_De_Custo_Relatorio
 
     Public Event Pesquisa_Concluida As Pesquisa_ConcluidaEventHandler
 
-    Private _Data_Inicial As Date? = New Date(Date.Today.Year, Date.Today.Month, 1)
-    Private _Data_Final As Date? = Date.Today
 
     Public ReadOnly Property Detalhe_Filial As New Detalhes_Sub_Tabela(Of Filiais)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
     Public ReadOnly Property Detalhe_Departamento As New Detalhes_Sub_Tabela(Of Departamentos)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
@@ -33,24 +31,6 @@ Public Class Classe_Centro_De_Custo_Relatorio
     Public ReadOnly Property Lista_Tipo As String() = {Sintetico, Analitico}
     Public Property Filtrado As String = Por_Pagamento
     Public Property Tipo As String = Sintetico
-
-    Public Property Data_Inicial As Date?
-        Get
-            Return _Data_Inicial
-        End Get
-        Set(value As Date?)
-            SetProperty(_Data_Inicial, value)
-        End Set
-    End Property
-
-    Public Property Data_Final As Date?
-        Get
-            Return _Data_Final
-        End Get
-        Set(value As Date?)
-            SetProperty(_Data_Final, value)
-        End Set
-    End Property
 
     ''' <summary>The lines of the last search.</summary>
     Public Property Linhas As New List(Of Linha_Centro_De_Custo)

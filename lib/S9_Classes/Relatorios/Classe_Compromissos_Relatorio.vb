@@ -10,7 +10,11 @@ Imports JaltaRio_Classe_Dados
 ''' Pesquisa_Concluida; Abrir_Relatorios prints them.
 ''' </summary>
 Public Class Classe_Compromissos_Relatorio
-    Inherits BindableBase
+    Inherits Classe_Relatorio_Periodo
+
+    Public Sub New()
+        MyBase.New(Date.Today, Date.Today)
+    End Sub
 
     Public Const Todos As String = "Todos"
     Public Const Pessoais As String = "Pessoais"
@@ -19,31 +23,11 @@ Public Class Classe_Compromissos_Relatorio
 
     Public Event Pesquisa_Concluida As Pesquisa_ConcluidaEventHandler
 
-    Private _Data_Inicial As Date? = Date.Today
-    Private _Data_Final As Date? = Date.Today
 
     Public ReadOnly Property Lista_Compromissos As String() = {Todos, Pessoais}
     Public ReadOnly Property Lista_Ordem As String() = {Por_Data, Por_Assunto}
     Public Property Compromissos As String = Todos
     Public Property Ordem As String = Por_Data
-
-    Public Property Data_Inicial As Date?
-        Get
-            Return _Data_Inicial
-        End Get
-        Set(value As Date?)
-            SetProperty(_Data_Inicial, value)
-        End Set
-    End Property
-
-    Public Property Data_Final As Date?
-        Get
-            Return _Data_Final
-        End Get
-        Set(value As Date?)
-            SetProperty(_Data_Final, value)
-        End Set
-    End Property
 
     ''' <summary>The appointments read by the last search.</summary>
     Public Property Linhas As New List(Of View_Compromissos)

@@ -9,13 +9,15 @@ Imports S9_Utilitarios_Dados
 ''' Tipo_Relatorio "Analítico" lists each entry, "Sintético" counts them by employee and module.
 ''' </summary>
 Public Class Classe_Logs_Relatorio
-    Inherits JaltaRio_Classe_Dados.BindableBase
+    Inherits Classe_Relatorio_Periodo
+
+    Public Sub New()
+        MyBase.New(Date.Today, Date.Today)
+    End Sub
 
     Public Const Analitico As String = "Analítico"
     Public Const Sintetico As String = "Sintético"
 
-    Private _Data_Inicial As Date? = Date.Today
-    Private _Data_Final As Date? = Date.Today
     Private _Modulo As String = ""
     Private _Nome_Estacao As String = ""
     Private _Tipo_Relatorio As String = Analitico
@@ -28,24 +30,6 @@ Public Class Classe_Logs_Relatorio
     Public ReadOnly Property Lista_Tipos_Relatorio As String() = {Analitico, Sintetico}
     ''' <summary>The stations (computers) that wrote to the log (Adicionar_Estacoes).</summary>
     Public ReadOnly Property Lista_Estacoes As New ObjectModel.ObservableCollection(Of String)
-
-    Public Property Data_Inicial As Date?
-        Get
-            Return _Data_Inicial
-        End Get
-        Set(value As Date?)
-            SetProperty(_Data_Inicial, value)
-        End Set
-    End Property
-
-    Public Property Data_Final As Date?
-        Get
-            Return _Data_Final
-        End Get
-        Set(value As Date?)
-            SetProperty(_Data_Final, value)
-        End Set
-    End Property
 
     Public Property Modulo As String
         Get

@@ -9,11 +9,9 @@ Imports S9_Utilitarios_Dados
 ''' supplier, by serial number and date.
 ''' </summary>
 Public Class Classe_Movimentacao_Produto_Serie_Relatorio
-    Inherits JaltaRio_Classe_Dados.BindableBase
+    Inherits Classe_Relatorio_Periodo
 
     Private _Serie As String = ""
-    Private _Data_Inicial As Date? = New Date(Date.Today.Year, Date.Today.Month, 1)
-    Private _Data_Final As Date? = Date.Today
 
     Public Event Terminou_Pesquisa()
 
@@ -26,24 +24,6 @@ Public Class Classe_Movimentacao_Produto_Serie_Relatorio
         End Get
         Set(value As String)
             SetProperty(_Serie, value)
-        End Set
-    End Property
-
-    Public Property Data_Inicial As Date?
-        Get
-            Return _Data_Inicial
-        End Get
-        Set(value As Date?)
-            SetProperty(_Data_Inicial, value)
-        End Set
-    End Property
-
-    Public Property Data_Final As Date?
-        Get
-            Return _Data_Final
-        End Get
-        Set(value As Date?)
-            SetProperty(_Data_Final, value)
         End Set
     End Property
 

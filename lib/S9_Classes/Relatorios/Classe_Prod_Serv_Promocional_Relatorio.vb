@@ -11,7 +11,11 @@ Imports JaltaRio_Classe_Dados
 ''' Pesquisar_Promocao reads them and raises Pesquisa_Concluida; Abrir_Relatorio prints them.
 ''' </summary>
 Public Class Classe_Prod_Serv_Promocional_Relatorio
-    Inherits BindableBase
+    Inherits Classe_Relatorio_Periodo
+
+    Public Sub New()
+        MyBase.New(Date.Today, Date.Today)
+    End Sub
 
     Public Const Situacao_Todas As String = "Todas"
     Public Const Situacao_Vigentes As String = "Vigentes"
@@ -21,8 +25,6 @@ Public Class Classe_Prod_Serv_Promocional_Relatorio
 
     Public Event Pesquisa_Concluida As Pesquisa_ConcluidaEventHandler
 
-    Private _Data_Inicial As Date? = Date.Today
-    Private _Data_Final As Date? = Date.Today
 
     Public ReadOnly Property Detalhe_Filial As New Detalhes_Sub_Tabela(Of Filiais)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
     Public ReadOnly Property Detalhe_ProdServ_Classe As New Detalhes_Sub_Tabela(Of Classes)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
@@ -42,24 +44,6 @@ Public Class Classe_Prod_Serv_Promocional_Relatorio
     Public ReadOnly Property Lista_Ordem As String() = {Ordem_Codigo, Ordem_Nome}
     Public Property Situacao As String = Situacao_Todas
     Public Property Ordem As String = Ordem_Codigo
-
-    Public Property Data_Inicial As Date?
-        Get
-            Return _Data_Inicial
-        End Get
-        Set(value As Date?)
-            SetProperty(_Data_Inicial, value)
-        End Set
-    End Property
-
-    Public Property Data_Final As Date?
-        Get
-            Return _Data_Final
-        End Get
-        Set(value As Date?)
-            SetProperty(_Data_Final, value)
-        End Set
-    End Property
 
     ''' <summary>The promotions read by the last search.</summary>
     Public Property Linhas As New List(Of Linha_Promocao_Relatorio)

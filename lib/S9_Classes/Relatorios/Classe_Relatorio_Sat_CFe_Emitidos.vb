@@ -10,35 +10,15 @@ Imports S9_Utilitarios_Dados
 ''' cancelled ones out, Check_Autorizadas the authorised ones.
 ''' </summary>
 Public Class Classe_Relatorio_Sat_CFe_Emitidos
-    Inherits JaltaRio_Classe_Dados.BindableBase
+    Inherits Classe_Relatorio_Periodo
 
     Public Const Modelo_CFe As String = "59"
 
-    Private _Data_Inicial As Date? = New Date(Date.Today.Year, Date.Today.Month, 1)
-    Private _Data_Final As Date? = Date.Today
     Private _Check_Canceladas As Boolean
     Private _Check_Autorizadas As Boolean
 
     Public ReadOnly Property Detalhe_Filial As New Detalhes_Sub_Tabela(Of Filiais)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
     Public ReadOnly Property Listas As New Listas_Relatorio_Sat_CFe_Emitidos
-
-    Public Property Data_Inicial As Date?
-        Get
-            Return _Data_Inicial
-        End Get
-        Set(value As Date?)
-            SetProperty(_Data_Inicial, value)
-        End Set
-    End Property
-
-    Public Property Data_Final As Date?
-        Get
-            Return _Data_Final
-        End Get
-        Set(value As Date?)
-            SetProperty(_Data_Final, value)
-        End Set
-    End Property
 
     ''' <summary>The cancelled CF-e are not printed.</summary>
     Public Property Check_Canceladas As Boolean

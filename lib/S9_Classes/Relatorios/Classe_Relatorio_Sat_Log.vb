@@ -9,7 +9,7 @@ Imports S9_Excecao.Excecoes.Validacao
 ''' of its log and the changes of its activation code, or one of them (Tipo: the screen that wrote the entry).
 ''' </summary>
 Public Class Classe_Relatorio_Sat_Log
-    Inherits JaltaRio_Classe_Dados.BindableBase
+    Inherits Classe_Relatorio_Periodo
 
     ''' <summary>A kind of entry offered: the screen that writes it and its name.</summary>
     Public Class Tipo_Log
@@ -20,32 +20,12 @@ Public Class Classe_Relatorio_Sat_Log
         End Function
     End Class
 
-    Private _Data_Inicial As Date? = New Date(Date.Today.Year, Date.Today.Month, 1)
-    Private _Data_Final As Date? = Date.Today
     Private _Tipo As String = ""
 
     Public ReadOnly Property Lista_Tipo As New List(Of Tipo_Log) From {
         New Tipo_Log With {.Tipo = "", .Descricao = "Todos"},
         New Tipo_Log With {.Tipo = [Enum].Telas.Tela_SAT_Log.ToString, .Descricao = "Extração de Log"},
         New Tipo_Log With {.Tipo = [Enum].Telas.Codigo_Ativacao_SAT.ToString, .Descricao = "Código de Ativação"}}
-
-    Public Property Data_Inicial As Date?
-        Get
-            Return _Data_Inicial
-        End Get
-        Set(value As Date?)
-            SetProperty(_Data_Inicial, value)
-        End Set
-    End Property
-
-    Public Property Data_Final As Date?
-        Get
-            Return _Data_Final
-        End Get
-        Set(value As Date?)
-            SetProperty(_Data_Final, value)
-        End Set
-    End Property
 
     ''' <summary>The kind printed ("" for all).</summary>
     Public Property Tipo As String

@@ -8,33 +8,13 @@ Imports S9_Excecao.Excecoes.Validacao
 ''' the list of branches with its additions and removals, the dates and the sales read.
 ''' </summary>
 Public MustInherit Class Classe_Relatorio_Varias_Filiais
-    Inherits JaltaRio_Classe_Dados.BindableBase
+    Inherits Classe_Relatorio_Periodo
 
     Public Const Maximo_Filiais As Integer = 9
 
-    Private _Data_Inicial As Date? = New Date(Date.Today.Year, Date.Today.Month, 1)
-    Private _Data_Final As Date? = Date.Today
 
     ''' <summary>The branches compared, in the order of the columns.</summary>
     Public ReadOnly Property Lista_Filiais As New ObservableCollection(Of View_Funcionarios_Filiais_Permitido)
-
-    Public Property Data_Inicial As Date?
-        Get
-            Return _Data_Inicial
-        End Get
-        Set(value As Date?)
-            SetProperty(_Data_Inicial, value)
-        End Set
-    End Property
-
-    Public Property Data_Final As Date?
-        Get
-            Return _Data_Final
-        End Get
-        Set(value As Date?)
-            SetProperty(_Data_Final, value)
-        End Set
-    End Property
 
     ''' <summary>Adds a branch to the list; the message says why it was not added ("" when it was).</summary>
     Public Function Adiciona_Filial(Codigo As String, Nome As String, Ordem As Integer) As String

@@ -10,10 +10,12 @@ Imports S9_Utilitarios_Dados
 ''' alone (the delivery screen's print) needs neither.
 ''' </summary>
 Public Class Classe_Romaneio_Relatorio
-    Inherits JaltaRio_Classe_Dados.BindableBase
+    Inherits Classe_Relatorio_Periodo
 
-    Private _Data_Inicial As Date?
-    Private _Data_Final As Date?
+    Public Sub New()
+        MyBase.New(Nothing, Nothing)
+    End Sub
+
     Private _Sequencia_Inicial As Integer?
     Private _Sequencia_Final As Integer?
 
@@ -22,24 +24,6 @@ Public Class Classe_Romaneio_Relatorio
     Public ReadOnly Property Detalhe_Frete As New Detalhes_Sub_Tabela(Of Frete)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
     Public ReadOnly Property Detalhe_Filial As New Detalhes_Sub_Tabela(Of Filiais)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
     Public ReadOnly Property Detalhe_Vendedor As New Detalhes_Sub_Tabela(Of Funcionarios)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Apelido", "Ordem")
-
-    Public Property Data_Inicial As Date?
-        Get
-            Return _Data_Inicial
-        End Get
-        Set(value As Date?)
-            SetProperty(_Data_Inicial, value)
-        End Set
-    End Property
-
-    Public Property Data_Final As Date?
-        Get
-            Return _Data_Final
-        End Get
-        Set(value As Date?)
-            SetProperty(_Data_Final, value)
-        End Set
-    End Property
 
     Public Property Sequencia_Inicial As Integer?
         Get

@@ -9,15 +9,13 @@ Imports S9_Utilitarios_Dados
 ''' chosen). Synthetic: one line per customer; analytic: the sales under each customer.
 ''' </summary>
 Public Class Classe_Vendas_Por_Cliente_Relatorio
-    Inherits JaltaRio_Classe_Dados.BindableBase
+    Inherits Classe_Relatorio_Periodo
 
     Public Enum Tipos_Relatorio
         Sintetico
         Analitico
     End Enum
 
-    Private _Data_Inicial As Date? = New Date(Date.Today.Year, Date.Today.Month, 1)
-    Private _Data_Final As Date? = Date.Today
     Private _Tipo_Relatorio As Tipos_Relatorio = Tipos_Relatorio.Sintetico
 
     Public Event Pesquisa_Concluida As JaltaRio_Classe_Dados.Pesquisa_ConcluidaEventHandler
@@ -30,24 +28,6 @@ Public Class Classe_Vendas_Por_Cliente_Relatorio
     Public ReadOnly Property Detalhe_Comissionado As New Detalhes_Sub_Tabela(Of Funcionarios)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Apelido", "Ordem")
 
     Public ReadOnly Property Lista_Tipos_Relatorio As Tipos_Relatorio() = {Tipos_Relatorio.Sintetico, Tipos_Relatorio.Analitico}
-
-    Public Property Data_Inicial As Date?
-        Get
-            Return _Data_Inicial
-        End Get
-        Set(value As Date?)
-            SetProperty(_Data_Inicial, value)
-        End Set
-    End Property
-
-    Public Property Data_Final As Date?
-        Get
-            Return _Data_Final
-        End Get
-        Set(value As Date?)
-            SetProperty(_Data_Final, value)
-        End Set
-    End Property
 
     Public Property Tipo_Relatorio As Tipos_Relatorio
         Get

@@ -12,33 +12,17 @@ Imports S9_Utilitarios_Dados
 ''' accounts the settlements made (cheques, cards, slips ... by kind), with the share of each.
 ''' </summary>
 Public Class Classe_Vendas_Tipo_Recebimento_Relatorio
-    Inherits JaltaRio_Classe_Dados.BindableBase
+    Inherits Classe_Relatorio_Periodo
 
-    Private _Data_Inicial As Date? = Date.Today
-    Private _Data_Final As Date? = Date.Today
+    Public Sub New()
+        MyBase.New(Date.Today, Date.Today)
+    End Sub
+
 
     Public Event Pesquisa_Concluida As JaltaRio_Classe_Dados.Pesquisa_ConcluidaEventHandler
 
     Public ReadOnly Property Detalhe_Filial As New Detalhes_Sub_Tabela(Of Filiais)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
     Public ReadOnly Property Detalhe_Caixa As New Detalhes_Sub_Tabela(Of Caixas)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
-
-    Public Property Data_Inicial As Date?
-        Get
-            Return _Data_Inicial
-        End Get
-        Set(value As Date?)
-            SetProperty(_Data_Inicial, value)
-        End Set
-    End Property
-
-    Public Property Data_Final As Date?
-        Get
-            Return _Data_Final
-        End Get
-        Set(value As Date?)
-            SetProperty(_Data_Final, value)
-        End Set
-    End Property
 
     ''' <summary>The forms of receipt read by the last search.</summary>
     Public Property Linhas As New List(Of Linha_Tipo_Recebimento)
