@@ -1,4 +1,3 @@
-
 ''' <summary>
 ''' Row of the table Contagem_Estoque: a stock count (its number, description, situation - started or concluded - and
 ''' the kind of products it counts); its items are Contagem_Estoque_Itens.
