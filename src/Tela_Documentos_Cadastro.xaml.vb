@@ -242,7 +242,7 @@ Public Class DocumentRegistrationScreen
                                            If Procura_Codigo = 0 Then
                                                _Tela_Pai.Controlador.Nova_Linha()
 
-                                               Mostrar("Atenção", "O registro não foi encontrado.", Me.B_Novo)
+                                               Dialogo_Modal.Mostrar("Atenção", "O registro não foi encontrado.", Me.B_Novo)
                                                Texto_Titulo.Focus()
                                            End If
                                        End Sub)
@@ -341,7 +341,7 @@ Public Class DocumentRegistrationScreen
 
         If Not IO.File.Exists(Caminho_Arquivo) Then
             TXTextControl_Overlay.HideForm()
-            Mostrar("Atenção", "Arquivo inexistente!", Me.B_Adicionar_Documento)
+            Dialogo_Modal.Mostrar("Atenção", "Arquivo inexistente!", Me.B_Adicionar_Documento)
             TXTextControl_Overlay.ShowForm()
         End If
 
@@ -352,7 +352,7 @@ Public Class DocumentRegistrationScreen
 
         If Tamanho > 300 * 1024 Then
             TXTextControl_Overlay.HideForm()
-            Validar_Tamanho_Arquivo = Mostrar("Atenção",
+            Validar_Tamanho_Arquivo = Dialogo_Modal.Mostrar("Atenção",
                                               "O arquivo que você está inserindo é muito grande." & vbNewLine &
                                               "Você tem certeza que deseja inserir este arquivo?", Me.B_Adicionar_Documento, New String() {"Sim", "Não"}, New String() {"Estilo_Botao_Apagar", "Estilo_Botao_Busca"}, , "OK") = "Sim"
             TXTextControl_Overlay.ShowForm()
@@ -360,7 +360,7 @@ Public Class DocumentRegistrationScreen
 
         If Tamanho > 600 * 1024 Then
             TXTextControl_Overlay.HideForm()
-            Validar_Tamanho_Arquivo = Mostrar("Atenção",
+            Validar_Tamanho_Arquivo = Dialogo_Modal.Mostrar("Atenção",
                                               "O arquivo que você está inserindo é muito grande." & vbNewLine &
                                               "Inserir arquivo grandes pode resultar em lentidão ao acessar registros. " & vbNewLine &
                                               "Você tem certeza que deseja inserir este arquivo?", Me.B_Adicionar_Documento, New String() {"Sim", "Não"}, New String() {"Estilo_Botao_Apagar", "Estilo_Botao_Busca"}, , "OK") = "Sim"
@@ -369,7 +369,7 @@ Public Class DocumentRegistrationScreen
 
         If Tamanho > 2 * 1024 * 1024 Then
             TXTextControl_Overlay.HideForm()
-            Mostrar("Atenção", "O arquivo selecionado é maior do que o tamanho máximo suportado.", Me.B_Adicionar_Documento)
+            Dialogo_Modal.Mostrar("Atenção", "O arquivo selecionado é maior do que o tamanho máximo suportado.", Me.B_Adicionar_Documento)
             TXTextControl_Overlay.ShowForm()
 
             Validar_Tamanho_Arquivo = False
@@ -423,7 +423,7 @@ Public Class DocumentRegistrationScreen
             ' that folder is overwritten.
             If Controlador.Linha.Tipo_Stream = 9999 Then
                 Dim ms As IO.MemoryStream = New IO.MemoryStream(Convert.FromBase64String(Controlador.Linha.Arquivo))
-                TXTextControl_Overlay.Inserir_Imagem(New TXTextControl.Image(Drawing.Image.FromStream(ms)))
+                TXTextControl_Overlay.Inserir_Imagem(New TXTextControl.Image(System.Drawing.Image.FromStream(ms)))
             ElseIf Controlador.Linha.Tipo_Stream = 4 Then
                 Try
                     Dim Caminho_Completo As String
@@ -471,7 +471,7 @@ Public Class DocumentRegistrationScreen
         If Controlador.Linha.Tipo_Stream = 9999 Then
             Dim ms As IO.MemoryStream = New IO.MemoryStream(Convert.FromBase64String(Controlador.Linha.Arquivo))
 
-            TXTextControl_Overlay.Inserir_Imagem(New TXTextControl.Image(Drawing.Image.FromStream(ms)))
+            TXTextControl_Overlay.Inserir_Imagem(New TXTextControl.Image(System.Drawing.Image.FromStream(ms)))
         ElseIf Controlador.Linha.Tipo_Stream = 4 Then
             Try
                 Classe_Documentos.Gravar_Documento_Disco(Convert.FromBase64String(Controlador.Linha.Arquivo), Ambiente.Sistema.StartUpPath & "\" & Controlador.Linha.Nome_Arquivo)

@@ -53,11 +53,9 @@ Public Class UC_Documentos_Gerenciador_Filtros_Busca
         ' A new lookup window and handler are built on every magnifier click.
         _Pesquisa_Funcionarios = New Tela_Busca_Simples(Of S9DbContext, Funcionarios, Funcionarios, Classe_Funcionarios, Tela_Funcionarios)("Funcionários - Busca",
                                                                                                                                              {"Busca_Simples_Funcionarios", "Busca_Media_Funcionarios", "Busca_Completa_Funcionarios"},
-                                                                                                                                             Campo_Ordenacao:="Nome",
-                                                                                                                                             Classe_Filtro:=New Tela_Funcionarios_Busca_Filtro,
-                                                                                                                                             Zoom_Padrao:=1,
-                                                                                                                                             Titulo_Colunas_Em_Ordenacao:="Últimos Acessados",
-                                                                                                                                             Mostra_Atalho_Filtros:=True
+                                                                                                                                             Nome_Campo_Relevante:="Nome",
+                                                                                                                                             UserControl_Filtro:=New Tela_Funcionarios_Busca_Filtro,
+                                                                                                                                             Ultimos_Acessados_Titulo:="Últimos Acessados"
         )
         AddHandler _Pesquisa_Funcionarios.Alterou_Template, AddressOf Funcionarios_Template_Alterado
         _Pesquisa_Funcionarios.Abrir_Selecao(Tela_Pai.Tela_Pai.Tela_Pai.Tela_Raiz, Tela_Em_Si_Buscas_Documentos, Combo_Situacao, Funcionario_Busca.Text)

@@ -12,8 +12,9 @@ Public Class Classe_Documentos_Filtros
 
     Private Shared ReadOnly Tipos As String() = {"Carta", "E-mail", "Fax", "Folder", "Outros", "Propaganda", "Site"}
 
-    Public Sub New()
-        MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID, Ordem_Filial_Atual(), Ordem_Usuario_Atual(), "Documentos", "", True)
+    ''' <summary>Carregar False: the user's kept filter is not read (a register that lists one record's documents).</summary>
+    Public Sub New(Optional Carregar As Boolean = True)
+        MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID, Ordem_Filial_Atual(), Ordem_Usuario_Atual(), "Documentos", "", Carregar)
         Dim Area = CInt(Val(If(Valor_Campo("Ordem_Area", 0), 0)))
         If Area <> 0 Then Detalhe_Area.Valor_Salvar = Area
         AddHandler Detalhe_Area.Valor_SalvarChanged, Sub()
