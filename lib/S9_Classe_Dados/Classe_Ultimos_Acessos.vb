@@ -47,4 +47,20 @@ Public Class Classe_Ultimos_Acessos
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Lists the employees the user wrote to last from the messages (this screen's recent items, whose code is
+    ''' the employee's Ordem), newest first, with their nickname, job and photo.
+    ''' </summary>
+    Public Sub Pesquisar_Ultimos_Acessos_Mensagens()
+        Using Contexto = Criar_Contexto()
+            Dim Recentes = Contexto.Set(Of Ultimos_Acessos)().AsNoTracking().
+                Where(Function(U) U.Ordem_Filial = _Ordem_Filial AndAlso U.Ordem_Funcionario = _Ordem_Funcionario AndAlso U.Tela = _Tela).
+                OrderByDescending(Function(U) U.Data_Acesso).Take(Qtde_Recentes).
+                Join(Contexto.Set(Of Funcionarios)(), Function(U) U.Codigo_Inteiro, Function(F) F.Ordem,
+                     Function(U, F) New With {F.Ordem, F.Apelido, F.Cargo, F.Foto_Imagem}).ToList()
+            Inicia_Lista_Nao_Editavel(Recentes.Select(Function(R) New Ultimos_Acessos_Funcionarios With {
+                .Codigo_Inteiro = R.Ordem, .Apelido = R.Apelido, .Cargo = R.Cargo, .Foto_Imagem = R.Foto_Imagem}))
+        End Using
+    End Sub
+
 End Class

@@ -11,4 +11,19 @@ Public Class Pastas_Mensagens_Testes
         Assert.False(Classe_Funcionarios_Pastas_Mensagens.Nome_Reservado("Fornecedores"))
     End Sub
 
+    <Fact>
+    Public Sub Arvore_Da_Manutencao_Poe_As_Pastas_Do_Funcionario_Sob_Minhas_Pastas_Com_A_Soma()
+        Dim Arvore = Classe_Mensagens.Arvore_Pastas({
+            New Classe_Mensagens.Pasta_Gerenciador With {.Pasta = "Lixeira", .Quantidade = 4},
+            New Classe_Mensagens.Pasta_Gerenciador With {.Pasta = "Fornecedores", .Quantidade = 2},
+            New Classe_Mensagens.Pasta_Gerenciador With {.Pasta = "Bancos", .Quantidade = 5}})
+
+        Assert.Equal(4, Arvore.Single(Function(P) P.Nome = "Lixeira").Total)
+        Assert.Equal(0, Arvore.Single(Function(P) P.Nome = "Enviadas").Total)
+        Dim Minhas = Arvore.Last()
+        Assert.Equal("Minhas Pastas", Minhas.Nome)
+        Assert.Equal({"Bancos", "Fornecedores"}, Minhas.Sub_Pastas.Select(Function(P) P.Nome))
+        Assert.Equal(7, Minhas.Total)
+    End Sub
+
 End Class

@@ -33,6 +33,13 @@ Public Class Classe_Funcionarios_Pastas_Mensagens
         Else
             Executa_Pesquisa(Monta_Query_Pro(Contexto_Lista), 1)
         End If
+        ' The user's folders are those the messages screen offers to move a message to.
+        If Ordem_Funcionario = Ordem_Usuario_Atual() AndAlso Lista IsNot Nothing Then
+            S9_Funcoes.Funcoes.Lista_Pastas_Disponiveis.Clear()
+            For Each Pasta As Funcionarios_Pastas_Mensagens In Lista
+                S9_Funcoes.Funcoes.Lista_Pastas_Disponiveis.Add(Pasta)
+            Next
+        End If
     End Sub
 
     Public Sub Pesquisar_Pastas()

@@ -105,6 +105,31 @@ Public Class Classe_Mensagens
         Return Imagem
     End Function
 
+    Private _Controlador_Recentes As Classe_Ultimos_Acessos
+
+    ''' <summary>The employees the user wrote to last (his recent contacts of the messages), read when first asked.</summary>
+    Public ReadOnly Property Controlador_Recentes As Classe_Ultimos_Acessos
+        Get
+            If _Controlador_Recentes Is Nothing Then
+                _Controlador_Recentes = New Classe_Ultimos_Acessos(Conexao, Caminho_ArqID, Ordem_Filial_Atual(), Ordem_Usuario_Atual(), "Mensagens")
+                _Controlador_Recentes.Pesquisar_Ultimos_Acessos_Mensagens()
+            End If
+            Return _Controlador_Recentes
+        End Get
+    End Property
+
+    ''' <summary>Raised when the recipients of a message sent were recorded as recent contacts (Controlador_Recentes read again).</summary>
+    Public Event Gravacao_Recentes_Concluida()
+
+    ''' <summary>Records the recipients as the user's recent contacts and reads them again.</summary>
+    Private Sub Gravar_Recentes(Destinatarios As IEnumerable(Of View_Mensagens_Funcionarios))
+        For Each Destinatario In Destinatarios
+            Controlador_Recentes.Grava_Acesso(Destinatario.Ordem_Funcionario, If(Destinatario.Apelido, ""))
+        Next
+        Controlador_Recentes.Pesquisar_Ultimos_Acessos_Mensagens()
+        RaiseEvent Gravacao_Recentes_Concluida()
+    End Sub
+
     Private _Ordem_Funcionario_Pesquisa As Integer
     Private _Texto_Pesquisa As String = ""
 
@@ -123,10 +148,22 @@ Public Class Classe_Mensagens
         Return Consulta.OrderByDescending(Function(M) M.Data_Envio).ThenByDescending(Function(M) M.Ordem)
     End Function
 
-    ''' <summary>Lists the messages of the employee's copies in the folder (the first search of the screen: his inbox).</summary>
+    Private _Pagina As Integer = 1
+
+    ''' <summary>The page of the folder a search reads (1 and up, Limite_Pesquisa messages a page).</summary>
+    Public Property Pagina As Integer
+        Get
+            Return _Pagina
+        End Get
+        Set(value As Integer)
+            _Pagina = Math.Max(value, 1)
+        End Set
+    End Property
+
+    ''' <summary>Lists the messages of the employee's copies in the folder (the first search of the screen: his inbox), at the page asked.</summary>
     Public Sub Executa_Consultas_Iniciais()
         _Ordem_Funcionario_Pesquisa = Ordem_Usuario_Atual()
-        Executa_Pesquisa(Monta_Query_Pro(Contexto_Lista), 1)
+        Executa_Pesquisa(Monta_Query_Pro(Contexto_Lista), Pagina)
         Preparar_Lista()
     End Sub
 
@@ -340,6 +377,7 @@ Public Class Classe_Mensagens
                          .Ordem_Funcionario = D.Ordem_Funcionario, .Apelido = D.Apelido, .Pasta = Nome_Pasta(Pastas_Basicas_Mensagem.Meu_E_mail)}).ToList()
         Copias.Add(New View_Mensagens_Funcionarios With {.Ordem_Funcionario = Ordem_Usuario_Atual(), .Pasta = Nome_Pasta(Pastas_Basicas_Mensagem.Enviado), .Lida = True})
         Gravar_Mensagem(Mensagem, Copias)
+        Gravar_Recentes(Destinatarios)
     End Sub
 
     ''' <summary>Keeps the message being written in the user's drafts (recipients are kept with it, without copies).</summary>
@@ -428,6 +466,29 @@ Public Class Classe_Mensagens
             Lista_Pastas_Gerenciador.Add(New Pasta_Gerenciador With {.Pasta = Pasta.Pasta, .Quantidade = Pasta.Quantidade})
         Next
     End Sub
+
+    ''' <summary>The employee's folders as the maintenance tree shows them, each with how many messages it holds.</summary>
+    Public Function Pastas_Funcionario_Gerenciador(Ordem_Funcionario As Integer) As List(Of Funcionarios_Pastas_Mensagens)
+        Pesquisar_Pastas_Funcionario_Gerenciador(Ordem_Funcionario)
+        Return Arvore_Pastas(Lista_Pastas_Gerenciador)
+    End Function
+
+    ''' <summary>
+    ''' The tree of folders: the basic folders first, then "Minhas Pastas" holding the employee's own folders (the
+    ''' other folders his messages sit in), its total the sum of theirs. A folder with no message counts 0.
+    ''' </summary>
+    Public Shared Function Arvore_Pastas(Contagens As IEnumerable(Of Pasta_Gerenciador)) As List(Of Funcionarios_Pastas_Mensagens)
+        Dim Quantidades = Contagens.GroupBy(Function(P) P.Pasta).ToDictionary(Function(G) G.Key, Function(G) G.Sum(Function(P) P.Quantidade))
+        Dim Basicas = [Enum].GetValues(GetType(Pastas_Basicas_Mensagem)).Cast(Of Pastas_Basicas_Mensagem)().Select(Function(P) Nome_Pasta(P)).Distinct().ToList()
+        Dim Arvore = Basicas.Select(Function(Nome) New Funcionarios_Pastas_Mensagens With {.Nome = Nome, .Total = If(Quantidades.ContainsKey(Nome), Quantidades(Nome), 0)}).ToList()
+        Dim Minhas As New Funcionarios_Pastas_Mensagens With {.Nome = "Minhas Pastas"}
+        Minhas.Sub_Pastas = New ObservableCollection(Of Funcionarios_Pastas_Mensagens)(
+            Quantidades.Where(Function(P) Not Basicas.Contains(P.Key)).OrderBy(Function(P) P.Key).
+            Select(Function(P) New Funcionarios_Pastas_Mensagens With {.Nome = P.Key, .Total = P.Value, .Pasta_Mae = Minhas}))
+        Minhas.Total = Minhas.Sub_Pastas.Sum(Function(P) P.Total)
+        Arvore.Add(Minhas)
+        Return Arvore
+    End Function
 
     ''' <summary>Checks the folder and what is kept before the messages are deleted.</summary>
     Public Sub Valida_Campos_Gerenciador()
