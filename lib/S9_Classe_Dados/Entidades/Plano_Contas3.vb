@@ -126,4 +126,15 @@ Public Class Plano_Contas3
         End Set
     End Property
 
+    Private _Rec_Desp As String
+    ''' <summary>"R" (revenue) or "D" (expense), as its level 1 account: the lookups that offer one kind filter on it.</summary>
+    Public Property Rec_Desp As String
+        Get
+            Return _Rec_Desp
+        End Get
+        Set(value As String)
+            SetProperty(_Rec_Desp, value)
+        End Set
+    End Property
+
 End Class

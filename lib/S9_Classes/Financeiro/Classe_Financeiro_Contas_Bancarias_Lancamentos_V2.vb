@@ -55,6 +55,9 @@ Public Class Classe_Financeiro_Contas_Bancarias_Lancamentos_V2
 
     Public Property Filtro As New Filtros_Lancamentos
 
+    ''' <summary>The bank account of an entry being written (the cash register movement's deposit).</summary>
+    Public ReadOnly Property Detalhe_Conta As New Detalhes_Sub_Tabela(Of Contas_Bancarias, Financeiro_Contas_Bancarias_Lancamentos)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+
     Public Sub New()
         MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
     End Sub

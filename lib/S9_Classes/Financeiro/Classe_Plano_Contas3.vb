@@ -42,9 +42,16 @@ Public Class Classe_Plano_Contas3
         End Set
     End Property
 
-    ''' <summary>Writes the row with the level 2 account chosen in Detalhe_Plano_Contas2.</summary>
+    ''' <summary>Writes the row with the level 2 account chosen in Detalhe_Plano_Contas2 and the kind (Rec_Desp) of its level 1 account.</summary>
     Public Overrides Sub Gravar_Linha()
-        If Linha IsNot Nothing Then Linha.Ordem_Plano_Contas2 = CInt(Val(Detalhe_Plano_Contas2.Valor_Salvar))
+        If Linha IsNot Nothing Then
+            Dim Ordem2 = CInt(Val(Detalhe_Plano_Contas2.Valor_Salvar))
+            Linha.Ordem_Plano_Contas2 = Ordem2
+            Linha.Rec_Desp = (From P2 In Contexto_Linha.Set(Of Plano_Contas2)()
+                              Join P1 In Contexto_Linha.Set(Of Plano_Contas1)() On P2.Ordem_Plano_Contas1 Equals P1.Ordem
+                              Where P2.Ordem = Ordem2
+                              Select P1.Rec_Desp).FirstOrDefault()
+        End If
         MyBase.Gravar_Linha()
     End Sub
 

@@ -81,7 +81,8 @@ Public Class Classe_Sangria_Caixa_v2
                            Recebimentos.Where(Function(R) R.Pagar_Receber = Pagar).Sum(Function(R) R.Dinheiro_Valor - R.Troco) +
                            Sangrias.Where(Function(S) S.Ordem_Caixa_Destino = Caixa).Sum(Function(S) S.Valor_Dinheiro) -
                            Sangrias.Where(Function(S) S.Ordem_Caixa = Caixa).Sum(Function(S) S.Valor_Dinheiro)
-            Dim Vales = Recebimentos.Where(Function(R) R.Pagar_Receber = Receber).Sum(Function(R) R.Vale_Valor) +
+            Dim Vales = Recebimentos.Where(Function(R) R.Pagar_Receber = Receber).Sum(Function(R) R.Vale_Valor) -
+                        Recebimentos.Where(Function(R) R.Pagar_Receber = Pagar).Sum(Function(R) R.Vale_Valor) +
                         Sangrias.Where(Function(S) S.Ordem_Caixa_Destino = Caixa).Sum(Function(S) S.Valor_Vales) -
                         Sangrias.Where(Function(S) S.Ordem_Caixa = Caixa).Sum(Function(S) S.Valor_Vales)
             Valor_Disponivel = Math.Max(Dinheiro, 0D)

@@ -1,0 +1,70 @@
+Imports System.Collections.ObjectModel
+Imports S9_Ambiente.Enumerador.Financeiro
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports S9_Excecao.Excecoes.Validacao
+Imports Xunit
+
+Public Class Movimento_Caixa_Testes
+
+    <Fact>
+    Public Sub Aba_De_Dinheiro_Lanca_So_Contas_Completas_E_Move_O_Total_Delas()
+        Dim Aba As New Classe_Caixa_Movimento_v2.Controlador_Aba_Dinheiro With {.Opcao_Retirada = Opcoes_Informacoes_Dinheiro_Vale_Debito.Conta_Paga}
+        Dim Contas = Aba.Controlador_Financeiro_Conta
+        Contas.Detalhe_Cli_For.Desabilita_Buscas = True
+        Contas.Detalhe_Plano_Contas3.Desabilita_Buscas = True
+        Assert.Equal("Fornecedor", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Aba.Adiciona_Lista_Contas_Grid()).Nome_Campo)
+
+        Contas.Detalhe_Cli_For.Valor_Salvar = 7
+        Contas.Detalhe_Plano_Contas3.Valor_Salvar = 3
+        Contas.Linha.Descricao = "Luz"
+        Assert.Equal("Valor", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Aba.Adiciona_Lista_Contas_Grid()).Nome_Campo)
+
+        Contas.Linha.Valor_Total = 80D
+        Aba.Adiciona_Lista_Contas_Grid()
+        Contas.Detalhe_Cli_For.Valor_Salvar = 7
+        Contas.Detalhe_Plano_Contas3.Valor_Salvar = 3
+        Contas.Linha.Descricao = "Água"
+        Contas.Linha.Valor_Total = 20D
+        Aba.Adiciona_Lista_Contas_Grid()
+        Assert.Equal(100D, Aba.Valor)
+        Assert.Equal(7, CType(Contas.Lista(0), Financeiro_Contas).Ordem_Cli_For)
+
+        Aba.Excluir_Conta_Paga({CType(Contas.Lista(0), Financeiro_Contas)})
+        Assert.Equal(20D, Aba.Valor)
+    End Sub
+
+    <Fact>
+    Public Sub Movimento_Pede_Caixa_Acao_Do_Valor_E_Destino_Diferente_Do_Caixa()
+        Dim Movimento As New Classe_Movimento_Caixa_v2
+        Movimento.Detalhe_Filial.Desabilita_Buscas = True
+        Movimento.Detalhe_Caixa.Desabilita_Buscas = True
+        Movimento.Detalhe_Filial.Valor_Salvar = 1
+        Assert.Equal("Caixa", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Movimento.Validar()).Nome_Campo)
+
+        Movimento.Detalhe_Caixa.Valor_Salvar = 4
+        Movimento.Controlador_Aba_Vale.Valor = 10D
+        Assert.Equal("Ação", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Movimento.Validar()).Nome_Campo)
+
+        Movimento.Controlador_Aba_Vale.Acao = Credito_Debito.Sair_Caixa
+        Movimento.Controlador_Aba_Cheque.Detalhe_Caixa.Desabilita_Buscas = True
+        Movimento.Controlador_Aba_Cheque.Detalhe_Caixa.Valor_Salvar = 4
+        Assert.Throws(Of Campo_Incorreto)(Sub() Movimento.Validar())
+
+        Movimento.Controlador_Aba_Cheque.Detalhe_Caixa.Valor_Salvar = 5
+        Movimento.Validar()
+    End Sub
+
+    <Fact>
+    Public Sub Aba_De_Cartoes_Soma_O_Que_Entra_E_O_Que_Sai()
+        Dim Aba As New Classe_Caixa_Movimento_v2.Controlador_Aba_Cartao_Credito
+        Aba.Controlador_Recebimento_Pagamento_Cartao.Lista_Formas_Contas.Add(New Financeiro_Formas_Recebimento_Pagamento_Contas_v2 With {.Valor = 30D})
+        Aba.Controlador_Recebimento_Pagamento_Cartao.Lista_Formas_Contas.Add(New Financeiro_Formas_Recebimento_Pagamento_Contas_v2 With {.Valor = 12.5D})
+        Aba.Parcelas_Remover = New ObservableCollection(Of IFinanceiro_Contas)({New Financeiro_Contas With {.Valor_Total = 40D}})
+        Assert.Equal(42.5D, Aba.Valor_Adicionar)
+        Assert.Equal(40D, Aba.Valor_Remover)
+        Assert.Equal(1, JaltaRio_Funcoes.Ex_Enumeradores.Ler_Adicional(Credito_Debito.Entrar_Caixa))
+        Assert.Equal(-1, JaltaRio_Funcoes.Ex_Enumeradores.Ler_Adicional(Credito_Debito.Debito))
+    End Sub
+
+End Class
