@@ -178,6 +178,19 @@ Public MustInherit Class Classe_Movimento
         End Get
     End Property
 
+    Private _Controlador_Dados_NFSe As Classe_Movimento_Dados_NFSe
+
+    ''' <summary>The NFS-e data of the movement, read on first use.</summary>
+    Public ReadOnly Property Controlador_Dados_NFSe As Classe_Movimento_Dados_NFSe
+        Get
+            If _Controlador_Dados_NFSe Is Nothing Then
+                _Controlador_Dados_NFSe = New Classe_Movimento_Dados_NFSe
+                _Controlador_Dados_NFSe.Ordem_Movimento = If(Linha Is Nothing, 0, Linha.Ordem)
+            End If
+            Return _Controlador_Dados_NFSe
+        End Get
+    End Property
+
     ''' <summary>The settings of the movement's screen, read on first use (Configuracoes_Carregadas).</summary>
     Public ReadOnly Property Configuracoes_Movimento As Classe_Configuracoes_Tela_Saida
         Get

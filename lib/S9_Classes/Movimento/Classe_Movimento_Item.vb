@@ -303,6 +303,29 @@ Public MustInherit Class Classe_Movimento_Item
             Item.Linha_Banco_Dados.Ordem_CFOP_Serv_NF = Ordem_CFOP
         Next
     End Sub
+
+    ''' <summary>
+    ''' Sets the products' ICMS once the movement's freight or accessory expenses changed: both are
+    ''' shared among the products in proportion to their totals (the last one takes the rounding rest)
+    ''' and join each product's ICMS base; the ICMS value is the base times the item's ICMS percentage.
+    ''' </summary>
+    Public Sub Configurar_Impostos_Itens()
+        Dim Produtos = Lista_Produtos_Sem_Excluidos
+        Dim Movimento = If(Controlador_Movimento Is Nothing, Nothing, Controlador_Movimento.Linha)
+        Dim A_Ratear = If(Movimento Is Nothing, 0D, Movimento.Frete_Valor_Somado + Movimento.Despesa_Acessoria)
+        Dim Total = Produtos.Sum(Function(I) I.Preco_Total_Com_Desconto)
+        Dim Resto = A_Ratear
+        For i = 0 To Produtos.Count - 1
+            Dim Item = Produtos(i)
+            Dim Parte = If(i = Produtos.Count - 1, Resto,
+                           If(Total = 0, 0D, Math.Round(A_Ratear * Item.Preco_Total_Com_Desconto / Total, 2, MidpointRounding.AwayFromZero)))
+            Resto -= Parte
+            With Item.Linha_Banco_Dados
+                .ICMS_Normal_Base = Item.Preco_Total_Com_Desconto + Parte
+                .ICMS_Normal_Valor = Math.Round(.ICMS_Normal_Base * .ICMS_Normal_Percentual / 100D, 2, MidpointRounding.AwayFromZero)
+            End With
+        Next
+    End Sub
 #End Region
 
 #Region "Banco de dados"
