@@ -90,7 +90,7 @@ Public Class Tela_Relatorio_Contas_Receber_Cartao_Credito
             Controlador.Pesquisar_Cartoes()
 
             Dim Nome_Relatorio As String = "Imprimiu relatório - " & Ler_Nome(Controlador.Tipo)
-            Log.Escrever(Modulo_Atual, Telas.Relatorio_Contas_a_Receber_Cartoes_de_Credito, Acao.IMPRIMIR, Nome_Relatorio)
+            Log.Escrever(Modulo.Relatorios, Telas.Relatorio_Contas_a_Receber_Cartoes_de_Credito, Acao.IMPRIMIR, Nome_Relatorio)
 
         Catch ex As Campo_Obrigatorio_Branco
             ' Both branch field names point at the branch box. An unmatched name leaves Detalhe as
