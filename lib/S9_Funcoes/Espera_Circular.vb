@@ -82,6 +82,13 @@ Public Class Espera_Circular
         AddHandler Unloaded, Sub() Parar()
     End Sub
 
+    ''' <summary>A wait that turns its ring or not (Animar) and covers what is under it with its pale background or not (Fundo).</summary>
+    Public Sub New(Animar As Boolean, Fundo As Boolean)
+        Me.New()
+        Me.Animar = Animar
+        If Not Fundo Then Background = Brushes.Transparent
+    End Sub
+
     Private Sub Girar()
         _Giro.BeginAnimation(RotateTransform.AngleProperty,
                              New DoubleAnimation(0, 360, New Duration(TimeSpan.FromSeconds(1))) With {.RepeatBehavior = RepeatBehavior.Forever})

@@ -1,7 +1,7 @@
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
-''' Row of the table Grupos_FuncionariosBase.
+''' The key of a group of employees, which the group rows (Grupos_Funcionarios_Detalhe, Grupos_Funcionarios) inherit.
 ''' </summary>
 Public Class Grupos_FuncionariosBase
     Inherits BindableBase

@@ -1,19 +1,8 @@
-Imports JaltaRio_Classe_Dados
-
 ''' <summary>
-''' Row of the table Grupos_Funcionarios_Detalhe.
+''' A group of employees as the searches and the lists of groups chosen hold it (its key Ordem, from
+''' Grupos_FuncionariosBase); the table is Grupos_Funcionarios.
 ''' </summary>
 Public Class Grupos_Funcionarios_Detalhe
-    Inherits BindableBase
-
-    Private _Ordem As Integer
-    Public Property Ordem As Integer
-        Get
-            Return _Ordem
-        End Get
-        Set(value As Integer)
-            SetProperty(_Ordem, value)
-        End Set
-    End Property
+    Inherits Grupos_FuncionariosBase
 
 End Class
