@@ -149,7 +149,7 @@ Partial Public Class Tela_ProdServ_Lancar_Promocao
 
         ' The spinner field is cleared after hiding, so the next operation creates a fresh
         ' instance.
-        S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(Me._Espera_Circular, 200, 0, True, Sub(Opac)
+        S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(Me._Espera_Circular, 200, 0, True, Sub()
                                                                                     End Sub, False, Nothing)
         Me._Espera_Circular = Nothing
         B_Gravar.Focus()
@@ -163,7 +163,7 @@ Partial Public Class Tela_ProdServ_Lancar_Promocao
     ''' <param name="Mensagem_Exception">Mensagem que será exibida caso der algum erro</param>
     Private Sub _Controlador_Terminou_Lancar_Promocoes(Qtde As Integer, Mensagem_Exception As String) Handles _Controlador.Terminou_Lancar_Promocoes
 
-        S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(Me._Espera_Circular, 200, 0, True, Sub(Opac)
+        S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(Me._Espera_Circular, 200, 0, True, Sub()
                                                                                     End Sub, False, Nothing)
         ' The detail records how many rows the controller reported as updated.
         If Ambiente.Filial_Atual.Instancia.Gravar_Log Then
