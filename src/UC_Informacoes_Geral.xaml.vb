@@ -32,4 +32,8 @@ Partial Public Class UC_Informacoes_Geral
         tela_doc.Controlador.Controlador_Filtro.Ordem_Cli_For = Tela_Pai.Controlador.Linha.Ordem
         tela_doc.Exibir_Sem_Tela_Busca(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Arvore_Visual.Localiza_Visual_Parent(Of Window)(Tela_Pai, Nothing), True, Nothing)
     End Sub
+
+    Private Sub Fechou_Tela_Doc()
+        B_Documentos.Focus()
+    End Sub
 End Class

@@ -22,14 +22,14 @@ Partial Public Class UC_Informacoes_Pagar
     Private Sub Button_Remontar_Click() Handles Button_Remontar.Click
         ' Summaries are zeroed before the search reruns.
         Tela_Pai.Controlador.Zerar_Valores_Quadros_Pagar()
-        Remontar_Pesquisa()
+        Atualizar_Quadros()
     End Sub
 
     Private Sub Atualizar_Quadros()
 
-        Atualizar_Quadros_Total_Geral()
-        Atualizar_Quadros_Totais_Situacoes()
-        Atualizar_Quadros_Pagas_Pagar()
+        Atualizar_Total_Geral()
+        Atualizar_Totais_Situacoes()
+        Atualizar_Pagas_Pagar()
     End Sub
 
     Private Sub UC_Informacoes_Pagar_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown

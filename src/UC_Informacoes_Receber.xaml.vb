@@ -84,7 +84,7 @@ Public Class UC_Informacoes_Receber
 
                                .Mover_Variaveis_Temp_Para_Normal(.Tabela_Temp_Receber_Valores_Tela_Em_Andamento, .Tabela_Receber_Valores_Tela)
 
-                               .Atualizar_Quadro_Total_Geral_Receber(Tela_Pai().Usuario_Logado)
+                               .Atualizar_Quadro_Total_Geral_Receber(Ambiente.Usuario_Atual.Instancia)
 
                            End With
 
@@ -103,7 +103,7 @@ Public Class UC_Informacoes_Receber
 
                                .Mover_Variaveis_Temp_Para_Normal(.Tabela_Temp_Receber_Valores_Tela_Em_Andamento, .Tabela_Receber_Valores_Tela)
 
-                               .Atualizar_Quadro_Totais_Situacoes_Receber(Tela_Pai().Usuario_Logado)
+                               .Atualizar_Quadro_Totais_Situacoes_Receber(Ambiente.Usuario_Atual.Instancia)
 
                            End With
 
@@ -122,7 +122,7 @@ Public Class UC_Informacoes_Receber
 
                                .Mover_Variaveis_Temp_Para_Normal(.Tabela_Temp_Receber_Valores_Tela_Em_Andamento, .Tabela_Receber_Valores_Tela)
 
-                               .Atualizar_Quadro_Recebidas_Receber(Tela_Pai().Usuario_Logado)
+                               .Atualizar_Quadro_Recebidas_Receber(Ambiente.Usuario_Atual.Instancia)
 
                            End With
 

@@ -335,6 +335,42 @@ Public Module Modulo_Animacoes
 
 #End Region
 
+#Region "Telas dos módulos"
+
+    ''' <summary>
+    ''' Opens Filho as a screen of the module over the screen open in its menu (Tela_Aberta; when it is none, over the
+    ''' screen that holds Pai), Pai disabled while it is up; with Animar_Depois_Pai_Pronto it fades in once Pai is
+    ''' drawn. Opcoes: the further options of a module's opening (callbacks, titles ...), which this one leaves as
+    ''' they are.
+    ''' </summary>
+    Public Sub Abrir_Tela_Modulo(Pai As UIElement, Filho As UIElement, Substituir As Boolean, Tela_Aberta As Object,
+                                 Animar_Depois_Pai_Pronto As Boolean, ParamArray Opcoes() As Object)
+        Dim Raiz As UIElement = If(TryCast(Tela_Aberta, UIElement), Raiz_Da_Tela(Pai))
+        Exibir_Tela(Filho, Raiz, Pai, True, 300, If(Animar_Depois_Pai_Pronto, 100, 0))
+    End Sub
+
+    ''' <summary>
+    ''' Opens Filho as a child tab of the module (over Abas, the module's tabs of child screens; when they are none,
+    ''' over the screen that holds Pai), as Abrir_Tela_Modulo does.
+    ''' </summary>
+    Public Sub Abrir_Aba_Modulo(Pai As UIElement, Filho As UIElement, Substituir As Boolean, Abas As Object, Form_Filho_Aberto As Boolean,
+                                Animar_Depois_Pai_Pronto As Boolean, ParamArray Opcoes() As Object)
+        Abrir_Tela_Modulo(Pai, Filho, Substituir, Abas, Animar_Depois_Pai_Pronto)
+    End Sub
+
+    ''' <summary>The outermost panel of the screen (or window) that holds Elemento.</summary>
+    Private Function Raiz_Da_Tela(Elemento As UIElement) As UIElement
+        Dim Atual As DependencyObject = Elemento
+        Dim Raiz As Panel = Nothing
+        While Atual IsNot Nothing
+            If TypeOf Atual Is Panel Then Raiz = DirectCast(Atual, Panel)
+            Atual = If(TypeOf Atual Is Visual, VisualTreeHelper.GetParent(Atual), LogicalTreeHelper.GetParent(Atual))
+        End While
+        Return Raiz
+    End Function
+
+#End Region
+
 #Region "Apoio"
 
     ''' <summary>The panel that hosts overlays of a screen: Tela_Raiz itself, or the panel inside it.</summary>

@@ -99,4 +99,47 @@ Public Class Classe_Cli_For_Permissoes
         End Get
     End Property
 
+    ''' <summary>The sections of the information screen (Tela_Informacoes) the employee may see.</summary>
+    Public ReadOnly Property CLI_FOR_INFO_VER_CONTA_CLIENTE As Boolean
+        Get
+            Return Valor_Boolean("CLI_FOR_INFO_VER_CONTA_CLIENTE")
+        End Get
+    End Property
+
+    Public ReadOnly Property CLI_FOR_INFO_VER_CONTATOS As Boolean
+        Get
+            Return Valor_Boolean("CLI_FOR_INFO_VER_CONTATOS")
+        End Get
+    End Property
+
+    Public ReadOnly Property CLI_FOR_INFO_VER_CONTAS_PAGAR As Boolean
+        Get
+            Return Valor_Boolean("CLI_FOR_INFO_VER_CONTAS_PAGAR")
+        End Get
+    End Property
+
+    Public ReadOnly Property CLI_FOR_INFO_VER_CONTAS_RECEBER As Boolean
+        Get
+            Return Valor_Boolean("CLI_FOR_INFO_VER_CONTAS_RECEBER")
+        End Get
+    End Property
+
+    Public ReadOnly Property CLI_FOR_INFO_VER_CREDITO As Boolean
+        Get
+            Return Valor_Boolean("CLI_FOR_INFO_VER_CREDITO")
+        End Get
+    End Property
+
+    Public ReadOnly Property CLI_FOR_INFO_VER_OS As Boolean
+        Get
+            Return Valor_Boolean("CLI_FOR_INFO_VER_OS")
+        End Get
+    End Property
+
+    Public ReadOnly Property CLI_FOR_INFO_VER_VENDAS As Boolean
+        Get
+            Return Valor_Boolean("CLI_FOR_INFO_VER_VENDAS")
+        End Get
+    End Property
+
 End Class

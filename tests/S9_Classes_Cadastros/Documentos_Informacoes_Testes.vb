@@ -1,0 +1,43 @@
+Imports S9_Ambiente.Enumerador.Financeiro
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports Xunit
+
+Public Class Documentos_Informacoes_Testes
+
+    Private Shared Function Conta(Situacao As Situacao_Conta, Vencimento As Date, Valor As Decimal, Pago As Decimal, Optional Juros As Decimal = 0, Optional Desconto As Decimal = 0) As Financeiro_Contas
+        Return New Financeiro_Contas With {.Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao), .Data_Vencimento = Vencimento,
+                                           .Valor_Total = Valor, .Valor_Pago = Pago, .Valor_Juros = Juros, .Valor_Desconto = Desconto}
+    End Function
+
+    <Fact>
+    Public Sub Quadros_das_contas_somam_total_pago_aberto_vencido_e_cada_situacao()
+        Dim Hoje As New Date(2024, 5, 10)
+        Dim Contas = {Conta(Situacao_Conta.Em_Aberto, Hoje.AddDays(-1), 100D, 30D, Juros:=5D),
+                      Conta(Situacao_Conta.Em_Aberto, Hoje, 50D, 0D),
+                      Conta(Situacao_Conta.Efetivada, Hoje.AddDays(-20), 80D, 80D, Desconto:=10D)}
+
+        Dim Totais = Classe_Cli_For_Informacoes.Totais_Contas(Contas, Hoje)
+
+        Assert.Equal(225D, Totais("Total_Geral"))
+        Assert.Equal(110D, Totais("Pagas_Recebidas"))
+        Assert.Equal(125D, Totais("Abertas"))
+        Assert.Equal(75D, Totais("Vencidas"))
+        Assert.Equal(155D, Totais("Situacao_" & Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)))
+    End Sub
+
+    <Fact>
+    Public Sub Movimentos_por_mes_do_mais_recente_sem_os_sem_data()
+        Dim Movimentos = {New Movimento With {.Data = New Date(2024, 3, 2), .Preco_Final_Somado = 10D},
+                          New Movimento With {.Data = New Date(2024, 4, 9), .Preco_Final_Somado = 7D},
+                          New Movimento With {.Data = New Date(2024, 3, 30), .Preco_Final_Somado = 5D},
+                          New Movimento With {.Data = Nothing, .Preco_Final_Somado = 99D}}
+
+        Dim Meses = Classe_Cli_For_Informacoes.Agrupar_Por_Mes(Movimentos)
+
+        Assert.Equal({"04/2024", "03/2024"}, Meses.Select(Function(M) M.Grupo))
+        Assert.Equal(2, Meses(1).Quantidade)
+        Assert.Equal(15D, Meses(1).Total)
+    End Sub
+
+End Class
