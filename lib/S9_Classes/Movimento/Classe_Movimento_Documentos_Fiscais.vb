@@ -12,6 +12,16 @@ Public Class Classe_Movimento_Documentos_Fiscais
         MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
     End Sub
 
+    Private _Controlador_NFe_Eventos As Classe_NFe_Eventos
+
+    ''' <summary>The events (cancellation, correction letter) of the movement's NF-e or NFC-e.</summary>
+    Public ReadOnly Property Controlador_NFe_Eventos As Classe_NFe_Eventos
+        Get
+            If _Controlador_NFe_Eventos Is Nothing Then _Controlador_NFe_Eventos = New Classe_NFe_Eventos
+            Return _Controlador_NFe_Eventos
+        End Get
+    End Property
+
     ''' <summary>The model of the consumer sale note filled by hand (model 02).</summary>
     Public Const Modelo_Nota_Consumidor As String = "02"
 
