@@ -1,4 +1,4 @@
-Namespace Animacoes
+Partial Public Class Animacoes
     ''' <summary>Called when a show/hide animation has finished.</summary>
     Public Delegate Sub Opacidade_CallBack()
-End Namespace
+End Class
