@@ -9,7 +9,7 @@ Partial Public Class Tela_SAT_Configuracao_Rede
 
 End Class
 
-Public Class Tela_SAT_Configuracoes
+Partial Public Class Tela_SAT_Configuracoes
     Inherits JaltaRioTela_Acoplavel
 
 End Class

@@ -37,6 +37,14 @@ Public Class Tela_SAT_Configuracoes
 
     Private Async Sub Carregar_Dados_Iniciais()
         Await _Controlador.Carregar_Config_SAT(Combo_Fabricante)
+        Cod_Ativacao.Password = _Controlador.SatProviders.StrCodAtivacao
+        _DChecker = New DirtyChecker With {.Container = Tela_Raiz}
+        _DChecker.Start()
+    End Sub
+
+    ' PasswordBox.Password cannot be bound: each change is passed to the controller.
+    Private Sub Cod_Ativacao_PasswordChanged(sender As Object, e As RoutedEventArgs) Handles Cod_Ativacao.PasswordChanged
+        _Controlador.SatProviders.StrCodAtivacao = Cod_Ativacao.Password
     End Sub
 
     Private Async Sub B_Gravar_Click() Handles B_Gravar.Click
@@ -46,7 +54,7 @@ Public Class Tela_SAT_Configuracoes
         Dispatcher.Invoke(Sub() B_Gravar.Focus())
 
         ' An empty message means the data is valid.
-        Dim Msg = Validar_Dados()
+        Dim Msg = _Controlador.Validar_Dados()
         If Msg <> "" Then
             Exibir_Dialogo(_Controlador.StrEntidade, Msg)
             Return

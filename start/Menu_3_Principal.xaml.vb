@@ -121,6 +121,7 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Fiscal_SAT, "Configuração de Rede", "SAT_Configuracao_Rede", Function() New Tela_SAT_Configuracao_Rede)
         Entrada(SubMenu_Fiscal_SAT, "Trocar Código de Ativação", "SAT_Trocar_Codigo_Ativacao", Function() New Tela_SAT_Trocar_Codigo_Ativacao)
         Entrada(SubMenu_Fiscal_SAT, "Consultar Status", "SAT_Consultar_Status", Function() New Tela_SAT_Consultar_Status)
+        Entrada(SubMenu_Fiscal_SAT, "Configurações do SAT", "SAT_Configuracoes", Function() New Tela_SAT_Configuracoes)
     End Sub
 
     ''' <summary>The operations search of one direction with its filter, as the screens that search operations build it.</summary>

@@ -53,4 +53,16 @@ Public Class SAT_Fiscal_Relatorios_Testes
         Assert.Equal("0", Status.Info_Estado_operacao_SAT)
     End Sub
 
+    <Fact>
+    Public Sub Configuracao_Do_SAT_Exige_Fabricante_Oferecido_E_Codigo_De_Ativacao()
+        Dim Configuracao As New Classe_Configuracao_SAT
+        Assert.Equal("Informe o fabricante do SAT.", Configuracao.Validar_Dados())
+        Configuracao.SatProviders.StrFabricante = "OUTRO"
+        Assert.Contains("OUTRO", Configuracao.Validar_Dados())
+        Configuracao.SatProviders.StrFabricante = "Tanca"
+        Assert.Equal("Informe o código de ativação do SAT.", Configuracao.Validar_Dados())
+        Configuracao.SatProviders.StrCodAtivacao = "12345678"
+        Assert.Equal("", Configuracao.Validar_Dados())
+    End Sub
+
 End Class

@@ -81,6 +81,14 @@ Public Class Classe_Configuracao_SAT
                         End Sub)
     End Function
 
+    ''' <summary>What is missing for the settings to be written (the maker, among those offered, and the activation code); "" when nothing.</summary>
+    Public Function Validar_Dados() As String
+        If String.IsNullOrWhiteSpace(SatProviders.StrFabricante) Then Return "Informe o fabricante do SAT."
+        If Not StrListaFornec.Contains(SatProviders.StrFabricante) Then Return "O fabricante '" & SatProviders.StrFabricante & "' não está entre os fabricantes de SAT oferecidos."
+        If String.IsNullOrWhiteSpace(SatProviders.StrCodAtivacao) Then Return "Informe o código de ativação do SAT."
+        Return ""
+    End Function
+
     ''' <summary>Writes the branch's SAT settings (maker and activation code required); True when written.</summary>
     Public Function Gravar() As Task(Of Boolean)
         Return Task.Run(Function()
