@@ -40,4 +40,20 @@ Public Class Documentos_Informacoes_Testes
         Assert.Equal(15D, Meses(1).Total)
     End Sub
 
+    <Fact>
+    Public Sub Extrato_lista_o_que_resta_de_cada_conta_por_cliente_e_vencimento()
+        Dim Ana As New Cli_For With {.Codigo = "2", .Nome = "Ana"}
+        Dim Bia As New Cli_For With {.Codigo = "1", .Nome = "Bia"}
+        Dim Contas = {Tuple.Create(Ana, New Financeiro_Contas With {.Descricao = "b", .Data_Vencimento = New Date(2024, 6, 1), .Valor_Total = 40D, .Valor_Pago = 10D}),
+                      Tuple.Create(Bia, New Financeiro_Contas With {.Descricao = "c", .Data_Vencimento = New Date(2024, 1, 1), .Valor_Total = 5D, .Valor_Pago = 0D}),
+                      Tuple.Create(Ana, New Financeiro_Contas With {.Descricao = "a", .Data_Vencimento = New Date(2024, 5, 1), .Valor_Total = 20D, .Valor_Pago = 0D}),
+                      Tuple.Create(Ana, New Financeiro_Contas With {.Descricao = "quitada", .Data_Vencimento = New Date(2024, 4, 1), .Valor_Total = 9D, .Valor_Pago = 9D})}
+
+        Dim Linhas = Classe_Documentos_Relatorio.Extrato(Contas)
+
+        Assert.Equal({"c", "a", "b"}, Linhas.Select(Function(L) L.Descricao))
+        Assert.Equal("1 - Bia", Linhas(0).Cli_For)
+        Assert.Equal(30D, Linhas(2).Saldo)
+    End Sub
+
 End Class
