@@ -164,6 +164,20 @@ Partial Public Class Tela_ProdServ
 
     End Function
 
+    ''' <summary>
+    ''' Reads the item Valor_Localizar (its Ordem when Usar_Ordem, else its code) for editing, unless the user keeps
+    ''' the pending changes. Procura_Codigo "0": an item not found is told and a blank one started.
+    ''' </summary>
+    Public Sub Editar(Valor_Localizar As Object, Optional Volta_Primeira_Aba As Boolean = True, Optional Procura_Codigo As Object = 0, Optional Usar_Ordem As Boolean = False) Implements ITela_Edicao_Local.Editar
+        If Not Confirma_Cancelar_Alteracoes() Then Exit Sub
+        _Editando = True
+        Inicia_Edicao()
+        If Volta_Primeira_Aba Then Slider_Menu.Seleciona_UserControl(Of FractionalStockScreen)(Aba_Cadastrais.UserControl, Nothing)
+        Dim Busca As New RecordLookupHandler With {.Screen = Me, .Value = Procura_Codigo, .OriginalValue = Valor_Localizar, .IsNew = Usar_Ordem}
+        Busca.LookupRecordOrNotify()
+        Busca.ConcludeEditing()
+    End Sub
+
     Public Sub Inicia_Edicao()
         Cancela_Tudo()
 

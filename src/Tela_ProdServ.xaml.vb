@@ -10,7 +10,6 @@ Imports S9_Classe_Dados
 Imports S9_DirtyChecker
 Imports S9_Funcoes
 
-<Microsoft.VisualBasic.CompilerServices.DesignerGenerated>
 Partial Public Class Tela_ProdServ
     Inherits Global.System.Windows.Controls.UserControl
     Implements ITela_Edicao_Local

@@ -553,6 +553,9 @@ Public Class Classe_ProdServ
         _Controlador_Grade = New Classe_ProdServ_Grade(If(Linha Is Nothing, 0, Linha.Ordem), True)
     End Sub
 
+    ''' <summary>The last movements of the current product (the last movements screen sets it for the product shown).</summary>
+    Public Property Controlador_Ultimas_Movimentacoes As Classe_ProdServ_Ultimas_Movimentacoes
+
     Private _Controlador_Fornecedor As Classe_ProdServ_Fornecedores
 
     ''' <summary>The suppliers of the current product, read when first asked for them and written with it.</summary>
