@@ -123,7 +123,7 @@ Partial Public Class DeliveryAddressView
         ' A null or empty error means nothing is shown here.
         If String.IsNullOrEmpty(Erro) = False Then
 
-            Exibir(_Tela_Pai.Grid_Raiz, _Tela_Pai.Grid_Em_Si, "Atenção", Erro, Nothing, {"Estilo_Botao_Apagar", "Estilo_Botao_Busca"}, , , Tamanhos_Dialogo_Modal.Minimo)
+            Dialogo.Exibir(_Tela_Pai.Grid_Raiz, _Tela_Pai.Grid_Em_Si, "Atenção", Erro, Nothing, {"Estilo_Botao_Apagar", "Estilo_Botao_Busca"}, , , Tamanhos_Dialogo_Modal.Minimo)
 
             Return
         End If
@@ -226,7 +226,7 @@ Partial Public Class DeliveryAddressView
 
             ' Campo is passed so the control tied to the error gets the focus when the message is
             ' shown.
-            Exibir(_Tela_Pai.Grid_Raiz, _Tela_Pai.Grid_Em_Si, "Atenção", Mensagem_Erro, , , , , Tamanhos_Dialogo_Modal.Minimo, , Campo)
+            Dialogo.Exibir(_Tela_Pai.Grid_Raiz, _Tela_Pai.Grid_Em_Si, "Atenção", Mensagem_Erro, , , , , Tamanhos_Dialogo_Modal.Minimo, , Campo)
 
         End If
 
@@ -245,7 +245,7 @@ Partial Public Class DeliveryAddressView
         ' Valor_Salvar being Nothing means no carrier has been chosen, either from the list or
         ' from a search.
         If _Controlador_Movimento_Entrega.Detalhe_Transportadora.Valor_Salvar Is Nothing Then
-            Exibir(_Tela_Pai.Grid_Raiz, _Tela_Pai.Grid_Em_Si, "Atenção", "Selecione um transporte antes de continuar.", , , , , Tamanhos_Dialogo_Modal.Minimo, , B_Selecionar)
+            Dialogo.Exibir(_Tela_Pai.Grid_Raiz, _Tela_Pai.Grid_Em_Si, "Atenção", "Selecione um transporte antes de continuar.", , , , , Tamanhos_Dialogo_Modal.Minimo, , B_Selecionar)
 
         Else
             Dim Frete_Selecionado = New View_Frete_Simples
@@ -314,7 +314,7 @@ Partial Public Class DeliveryAddressView
         ' Exibe uma mensagem padrão para Erros.
         If String.IsNullOrEmpty(Mensagem_Erro) = False Then
             'Exibe uma mensagem com o erro.
-            Exibir(_Tela_Pai.Grid_Raiz, _Tela_Pai.Grid_Em_Si, "Atenção", Mensagem_Erro, , , , , Tamanhos_Dialogo_Modal.Minimo, , Campo)
+            Dialogo.Exibir(_Tela_Pai.Grid_Raiz, _Tela_Pai.Grid_Em_Si, "Atenção", Mensagem_Erro, , , , , Tamanhos_Dialogo_Modal.Minimo, , Campo)
 
         End If
     End Sub
@@ -324,7 +324,7 @@ Partial Public Class DeliveryAddressView
 
         ' Volumes and freight bills need a stored movement. A new, unsaved line has none.
         If _Tela_Pai.Controlador_Movimento.Linha_Nova = True Then
-            Exibir(_Tela_Pai.Grid_Raiz, Tela_Em_Si, "Atenção",
+            Dialogo.Exibir(_Tela_Pai.Grid_Raiz, Tela_Em_Si, "Atenção",
                    "Encontre ou grave uma " & _Tela_Pai.Controlador_Movimento.Entrada_Saida_Minusculo & ".", ,
                    , , , Tamanhos_Dialogo_Modal.Minimo, , B_Volumes)
         Else
@@ -359,7 +359,7 @@ Partial Public Class DeliveryAddressView
         Handles B_Conhecimento.Click
 
         If _Tela_Pai.Controlador_Movimento.Linha_Nova = True Then
-            Exibir(_Tela_Pai.Grid_Raiz, _Tela_Pai.Grid_Em_Si, "Atenção",
+            Dialogo.Exibir(_Tela_Pai.Grid_Raiz, _Tela_Pai.Grid_Em_Si, "Atenção",
                    "Encontre ou grave uma " & _Tela_Pai.Controlador_Movimento.Entrada_Saida_Minusculo & ".", ,
                    , , , Tamanhos_Dialogo_Modal.Minimo, , B_Conhecimento)
         Else
