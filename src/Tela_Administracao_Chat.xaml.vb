@@ -86,6 +86,7 @@ Partial Public Class Tela_Administracao_Chat
         Me.Dispatcher.BeginInvoke(
             Sub()
 
+                Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, 300)
                 Me.Buscar.Focus()
 
                 Me._Pesquisando = False

@@ -81,6 +81,7 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Escritorio, "Parâmetros Fiscais da Filial", "Parametros_Fiscais_Filial", Function() New UC_Fiscal_Gravar_Config_Filial)
         Entrada(Menu_Principal.Escritorio, "Mala Direta - Manutenção", "Mala_Direta_Manutencao", Function() New Tela_MalaDireta_Manutencao)
         Entrada(Menu_Principal.Escritorio, "Mensagens", "Mensagens", Function() New TelaProcessosAcoplavel)
+        Entrada(Menu_Principal.Escritorio, "Administração do Chat", "Administracao_Chat", Function() New Tela_Administracao_Chat)
         Entrada(Menu_Principal.Escritorio, "Documentos - Manutenção", "Cadastro_Documentos", Function() New DocumentosManutencaoScreen)
         Entrada(Menu_Principal.Escritorio, "Layouts de E-mail", "Configuracoes_Layout_Email", Function() If(Ambiente.Fiscal.Geral.Executando_Fiscal, New Tela_Configuracao_Layout_Email_Fiscal, New Tela_Configuracao_Layout_Email))
         Entrada(Menu_Principal.Escritorio, "Abrir / Fechar Dias", "Abrir_Fechar_Dias", Function() New Tela_Abrir_Fechar_Dias)
