@@ -201,7 +201,7 @@ Public Class Tela_Passos_De_Cobranca
 
             ' Walks up from the clicked button to its list item. The step configured is that
             ' row's, which need not be the last one.
-            Dim item_selecionado As Passos_Cobranca = CType(Arvore_Visual.Localiza_Visual_Parent(Of JaltaRioListBoxItem)(CType(e.OriginalSource, Button), Nothing), FrameworkElement).DataContext
+            Dim item_selecionado As Grupos_Passos_Cobranca_Itens = CType(Arvore_Visual.Localiza_Visual_Parent(Of JaltaRioListBoxItem)(CType(e.OriginalSource, Button), Nothing), FrameworkElement).DataContext
 
             If Not Controlador.Controlador_Permissoes.PODE_ALTERAR_PASSO_EM_ANDAMENTO Then
                 S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", "O funcionário '" + Ambiente.Usuario_Atual.Instancia.Apelido + "' não tem permissão para alterar passos em andamento.", Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Media, Nothing, B_Apagar_Passo, Nothing, "", TextAlignment.Center, False, True, False)

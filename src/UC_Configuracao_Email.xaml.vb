@@ -51,14 +51,14 @@ Public Class UC_Configuracao_Email
         ' the parameter, otherwise the existing one is opened for editing.
         If _Controlador.Passo.Ordem_Layout_Email = 0 Then
             Tela_Layout.Exibir_Sem_Tela_Busca(Tela_Pai.Tela_Raiz, Tela_Em_Si, True, , , , Ambiente.Estilo_Borda_Fundo_Modulos.Telas)
-            Tela_Layout.Editar_Layout(Enumerador.Tipo_Tela_Email.Cobranca)
+            Tela_Layout.Editar_Layout(Enumerador.Tipo_Tela_Email.Cobranca, 0)
 
             AddHandler Tela_Layout.B_Voltar.Click, Sub()
                                                        Me.Focus()
                                                    End Sub
 
             AddHandler Tela_Layout.Gravar_Layout, Sub()
-                                                      Tela_Pai.Controlador.Parametro.Layout_Email_Passo = Tela_Layout.CL_Email
+                                                      Tela_Pai.Controlador.Parametro.Layout_Email_Passo = Tela_Layout.Controlador
                                                       Tela_Pai.Controlador.Parametro.Efetuar_Alteracoes()
                                                   End Sub
 
