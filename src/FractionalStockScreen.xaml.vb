@@ -17,4 +17,10 @@ Partial Public Class FractionalStockScreen
         End If
     End Function
 
+    ''' <summary>Shows a message over the register in the size asked; FocoRetorno gets the focus back when it is closed.</summary>
+    Private Sub MostrarDialogo(Tela_Raiz As UIElement, Tela_Em_Si As UIElement, Titulo As String, Mensagem As String,
+                               Optional tamanho As Tamanhos_Dialogo_Modal = Tamanhos_Dialogo_Modal.Medio, Optional FocoRetorno As Object = Nothing)
+        Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, Titulo, Mensagem, Tamanho:=tamanho, Retorno_Foco:=FocoRetorno)
+    End Sub
+
 End Class

@@ -996,7 +996,7 @@ Public Class FractionalStockScreen
     ''' makes to e before that point are seen while the uncheck is still being decided.
     ''' </summary>
     Private Async Sub Fracionar_Permitido_Before_UnChecked(sender As Object, e As Before_Check_UnCheckedEventArgs) Handles Fracionar_Permitido.Before_UnChecked
-        Await Controlador_Prod_Serv.Tenta_Desmarcar_Fracionamento(Me._Tela_Pai, sender, e)
+        Await Verificar_Movimentacoes_Fracionadas()
 
     End Sub
 

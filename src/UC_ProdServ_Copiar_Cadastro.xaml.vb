@@ -14,8 +14,6 @@ Public Class UC_ProdServ_Copiar_Cadastro
 
         Dim D As New Classe_ProdServ()
 
-        D.Ola = 0
-
         ' The row to save comes from the product loaded in the parent screen, with only Codigo
         ' replaced below.
         D.Linha = Tela_Pai.Controlador_Produtos.Linha.Copiar_Entidade

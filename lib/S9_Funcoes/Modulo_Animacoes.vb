@@ -113,10 +113,11 @@ Public Module Modulo_Animacoes
                                      Optional Tela_Em_Si As UIElement = Nothing, Optional Desabilitar As Boolean = True,
                                      Optional Tempo As Integer = 300, Optional Atraso As Integer = 0,
                                      Optional Escurecer As Boolean = True, Optional CallBack As Opacidade_CallBack = Nothing,
-                                     Optional Margem As Thickness? = Nothing, Optional Chanfro As Boolean = True,
+                                     Optional Chanfro As Boolean = True,
                                      Optional Objeto_Foco_Inicial As Object = Nothing,
                                      Optional Habilita_Tela As Object = Nothing, Optional Desabilita_Tela As Object = Nothing,
-                                     Optional Duracao_Animacao As Object = Nothing, Optional Delay_Animacao As Object = Nothing) As Task
+                                     Optional Duracao_Animacao As Object = Nothing, Optional Delay_Animacao As Object = Nothing,
+                                     Optional Margem As Thickness? = Nothing) As Task
         Dim Fim As New TaskCompletionSource(Of Boolean)
         Exibir_Tela(Tela, Tela_Raiz, Tela_Em_Si, Desabilitar, Tempo, Atraso, Escurecer,
                     Sub()

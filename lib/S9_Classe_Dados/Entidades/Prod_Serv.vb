@@ -431,4 +431,76 @@ Public Class Prod_Serv
         End Set
     End Property
 
+    Private _Ordem_NBS As Integer
+    Public Property Ordem_NBS As Integer
+        Get
+            Return _Ordem_NBS
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_NBS, value)
+        End Set
+    End Property
+
+    Private _Origem As Integer
+    Public Property Origem As Integer
+        Get
+            Return _Origem
+        End Get
+        Set(value As Integer)
+            SetProperty(_Origem, value)
+        End Set
+    End Property
+
+    Private _Tipo_Item As String
+    Public Property Tipo_Item As String
+        Get
+            Return _Tipo_Item
+        End Get
+        Set(value As String)
+            SetProperty(_Tipo_Item, value)
+        End Set
+    End Property
+
+    Private _Ex_Tipi As String
+    Public Property Ex_Tipi As String
+        Get
+            Return _Ex_Tipi
+        End Get
+        Set(value As String)
+            SetProperty(_Ex_Tipi, value)
+        End Set
+    End Property
+
+    Private _NVE As String
+    Public Property NVE As String
+        Get
+            Return _NVE
+        End Get
+        Set(value As String)
+            SetProperty(_NVE, value)
+        End Set
+    End Property
+
+    Private _Cod_Classificacao As String
+    Public Property Cod_Classificacao As String
+        Get
+            Return _Cod_Classificacao
+        End Get
+        Set(value As String)
+            SetProperty(_Cod_Classificacao, value)
+        End Set
+    End Property
+
+    ''' <summary>A new row with this one's fields (not its key), e.g. to register a copy of the product under another code.</summary>
+    Public Function Copiar_Entidade() As Prod_Serv
+        Dim Copia As New Prod_Serv
+        For Each Propriedade In GetType(Prod_Serv).GetProperties()
+            If Propriedade.Name = "Ordem" OrElse Not Propriedade.CanRead OrElse Not Propriedade.CanWrite OrElse Propriedade.GetIndexParameters().Length > 0 Then Continue For
+            Dim Tipo = Propriedade.PropertyType
+            If Tipo IsNot GetType(String) AndAlso GetType(Collections.IEnumerable).IsAssignableFrom(Tipo) Then Continue For
+            Propriedade.SetValue(Copia, Propriedade.GetValue(Me))
+        Next
+        Return Copia
+    End Function
+
 End Class

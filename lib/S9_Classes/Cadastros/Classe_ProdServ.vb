@@ -264,6 +264,58 @@ Public Class Classe_ProdServ
             Return _Detalhe_Mensagens_Nota
         End Get
     End Property
+
+    Private _Detalhe_Classe_Imposto_Saida As Detalhes_Sub_Tabela(Of Classe_Imposto)
+
+    ''' <summary>The tax class of the item's exits (tax tab).</summary>
+    Public ReadOnly Property Detalhe_Classe_Imposto_Saida As Detalhes_Sub_Tabela(Of Classe_Imposto)
+        Get
+            If _Detalhe_Classe_Imposto_Saida Is Nothing Then _Detalhe_Classe_Imposto_Saida = New Detalhes_Sub_Tabela(Of Classe_Imposto)(Conexao, "Codigo", "Nome", "Ordem", 0, Function(C) C.Tipo_Operacao = "S" And C.Inativo = False)
+            Return _Detalhe_Classe_Imposto_Saida
+        End Get
+    End Property
+
+    Private _Detalhe_Classe_Imposto_Entrada As Detalhes_Sub_Tabela(Of Classe_Imposto)
+
+    ''' <summary>The tax class of the item's entries (tax tab).</summary>
+    Public ReadOnly Property Detalhe_Classe_Imposto_Entrada As Detalhes_Sub_Tabela(Of Classe_Imposto)
+        Get
+            If _Detalhe_Classe_Imposto_Entrada Is Nothing Then _Detalhe_Classe_Imposto_Entrada = New Detalhes_Sub_Tabela(Of Classe_Imposto)(Conexao, "Codigo", "Nome", "Ordem", 0, Function(C) C.Tipo_Operacao = "E" And C.Inativo = False)
+            Return _Detalhe_Classe_Imposto_Entrada
+        End Get
+    End Property
+
+    Private _Detalhe_NCM As Detalhes_Sub_Tabela(Of NCM)
+
+    ''' <summary>The NCM of the item (tax tab).</summary>
+    Public ReadOnly Property Detalhe_NCM As Detalhes_Sub_Tabela(Of NCM)
+        Get
+            If _Detalhe_NCM Is Nothing Then _Detalhe_NCM = New Detalhes_Sub_Tabela(Of NCM)(Conexao, "Codigo", "Nome", "Ordem")
+            Return _Detalhe_NCM
+        End Get
+    End Property
+
+    Private _Detalhe_NBS As Detalhes_Sub_Tabela(Of NBS)
+
+    ''' <summary>The NBS of the service (tax tab).</summary>
+    Public ReadOnly Property Detalhe_NBS As Detalhes_Sub_Tabela(Of NBS)
+        Get
+            If _Detalhe_NBS Is Nothing Then _Detalhe_NBS = New Detalhes_Sub_Tabela(Of NBS)(Conexao, "Codigo", "Nome", "Ordem")
+            Return _Detalhe_NBS
+        End Get
+    End Property
+
+    ''' <summary>Sets the tax tab's code fields (tax classes, NCM, NBS) from the item, e.g. when the tab opens for a new item.</summary>
+    Public Sub Inicializa_Controlador_Aba_Impostos()
+        If Linha Is Nothing Then Exit Sub
+        Ler_Detalhe(Detalhe_Classe_Imposto_Saida, Linha.Ordem_Classe_Imposto_Saida)
+        Ler_Detalhe(Detalhe_Classe_Imposto_Entrada, Linha.Ordem_Classe_Imposto_Entrada)
+        Ler_Detalhe(Detalhe_NCM, Linha.Ordem_NCM)
+        Ler_Detalhe(Detalhe_NBS, Linha.Ordem_NBS)
+        For Each Nome In {"Detalhe_Classe_Imposto_Saida", "Detalhe_Classe_Imposto_Entrada", "Detalhe_NCM", "Detalhe_NBS"}
+            Envia_Propriedade_Alterada(Nome)
+        Next
+    End Sub
 #End Region
 
 #Region "Leitura e gravação"
@@ -312,6 +364,34 @@ Public Class Classe_ProdServ
         Envia_Propriedade_Detalhes(True)
     End Sub
 
+    ''' <summary>
+    ''' Starts a new item; Manter_Detalhes keeps the code fields chosen for the last one (class, group, tax classes ...),
+    ''' for registering several items alike one after another.
+    ''' </summary>
+    Public Overloads Sub Nova_Linha(Manter_Detalhes As Boolean)
+        If Not Manter_Detalhes OrElse Linha Is Nothing Then
+            Nova_Linha()
+            Exit Sub
+        End If
+        MyBase.Nova_Linha()
+        _Tipo_Inicial = ""
+        Detalhes_Para_Linha()
+        Envia_Propriedade_Detalhes(False)
+    End Sub
+
+    ''' <summary>Reads the item of code Valor (of key Valor with Usar_Ordem).</summary>
+    Public Overloads Function Acha1(Valor As Object, Usar_Ordem As Boolean) As Boolean
+        If Valor Is Nothing Then Return False
+        If Usar_Ordem Then
+            If Not IsNumeric(Valor) Then Return False
+            Dim Ordem = CInt(Valor)
+            Return Acha1(Function(P) P.Ordem = Ordem, Nothing, True)
+        End If
+        Dim Codigo = Convert.ToString(Valor).Trim()
+        If Codigo = "" Then Return False
+        Return Acha1(Function(P) P.Codigo = Codigo, Nothing, True)
+    End Function
+
     ''' <summary>Reads an item, with its code fields and the kind it has.</summary>
     Public Overrides Function Acha1(Condicao As Linq.Expressions.Expression(Of Func(Of Prod_Serv, Boolean)), Optional Incluir As String() = Nothing, Optional Novo_Contexto As Boolean = False) As Boolean
         Dim Achou = MyBase.Acha1(Condicao, Incluir, Novo_Contexto)
@@ -337,6 +417,7 @@ Public Class Classe_ProdServ
             Ler_Detalhe(Detalhe_Pesquisa2, Linha.Ordem_Pesquisa2)
             Ler_Detalhe(Detalhe_Pesquisa3, Linha.Ordem_Pesquisa3)
             Ler_Detalhe(Detalhe_Mensagens_Nota, Linha.Ordem_Mensagem_Nota)
+            Inicializa_Controlador_Aba_Impostos()
         End If
         For Each Nome In {"Detalhe_Classe", "Detalhe_Subclasse", "Detalhe_Grupo", "Detalhe_Familia", "Detalhe_Fabricante", "Detalhe_Moeda",
                           "Detalhe_Unidade_Venda", "Detalhe_Pesquisa1", "Detalhe_Pesquisa2", "Detalhe_Pesquisa3", "Detalhe_Mensagens_Nota"}
@@ -365,6 +446,10 @@ Public Class Classe_ProdServ
         Linha.Ordem_Pesquisa2 = Ordem_Detalhe(Detalhe_Pesquisa2)
         Linha.Ordem_Pesquisa3 = Ordem_Detalhe(Detalhe_Pesquisa3)
         Linha.Ordem_Mensagem_Nota = Ordem_Detalhe(Detalhe_Mensagens_Nota)
+        Linha.Ordem_Classe_Imposto_Saida = Ordem_Detalhe(Detalhe_Classe_Imposto_Saida)
+        Linha.Ordem_Classe_Imposto_Entrada = Ordem_Detalhe(Detalhe_Classe_Imposto_Entrada)
+        Linha.Ordem_NCM = Ordem_Detalhe(Detalhe_NCM)
+        Linha.Ordem_NBS = Ordem_Detalhe(Detalhe_NBS)
         Linha.Codigo_Ordenacao = Gera_Ordenacao(Linha.Codigo)
     End Sub
 
