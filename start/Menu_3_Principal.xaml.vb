@@ -81,6 +81,7 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Escritorio, "Configuração de Impressoras", "Configuracao_Impressoras", Function() New Tela_Configuracao_Impressoras)
         Entrada(Menu_Principal.Escritorio, "Parâmetros Fiscais da Filial", "Parametros_Fiscais_Filial", Function() New UC_Fiscal_Gravar_Config_Filial)
         Entrada(Menu_Principal.Escritorio, "Mala Direta - Manutenção", "Mala_Direta_Manutencao", Function() New Tela_MalaDireta_Manutencao)
+        Entrada(Menu_Principal.Escritorio, "Agenda - Busca", "Agenda", Function() New Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Agenda, S9_Classe_Dados.Agenda_Detalhes, S9_Classes.Classe_Agenda, Tela_Agenda)("Agenda - Busca", {"Busca_Simples_Agenda", "Busca_Media_Agenda", "Busca_Completa_Agenda"}, "Estilo_Expander_Busca_Escritorio", "Estilo_Borda_Externa_Escritorio", "Nome", New AgendaFilterSearchScreen, New Tela_Agenda_Busca_Contatos, Nothing, True, False, Nothing, "Outros Telefones", "Últimos Acessados", Nothing, True, Nothing, False, Ambiente.Versao_Shop.Normal))
         Entrada(Menu_Principal.Escritorio, "Mensagens", "Mensagens", Function() New TelaProcessosAcoplavel)
         Entrada(Menu_Principal.Escritorio, "Administração do Chat", "Administracao_Chat", Function() New Tela_Administracao_Chat)
         Entrada(Menu_Principal.Escritorio, "Documentos - Manutenção", "Cadastro_Documentos", Function() New DocumentosManutencaoScreen)
