@@ -69,7 +69,7 @@ Public Class UC_Informacoes_Historico_Cobranca
     End Sub
 
     Private Async Sub Pesquisar()
-        Await Controlador_Cobranca.Ler_Itens_Passos_Cobranca_Conta()
+        Await Controlador_Cobranca.Ler_Itens_Passos_Cobranca_Conta(Ordem_Conta, Ordem_Filial_Conta, Tipo_Conta)
     End Sub
 
     Private Sub JaltaRioDataGridColuna_Botao_Botao_Clicado(sender As Object, e As Botao_Clicado_EventArgs)

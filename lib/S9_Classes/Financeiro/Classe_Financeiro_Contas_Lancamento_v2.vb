@@ -29,6 +29,18 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
         Configuracoes = New Classe_Financeiro_Contas_Configuracoes_v2(Tipo_RecPag, Tela_Origem)
     End Sub
 
+    ''' <summary>The collection of the account being edited (Carregar_Informacoes_Cobranca reads its steps).</summary>
+    Public ReadOnly Property Cobranca As New Classe_Cobranca_Manutencao
+
+    ''' <summary>Reads the collection steps taken on the account being edited into Cobranca.Lista_Passos_Conta.</summary>
+    Public Function Carregar_Informacoes_Cobranca() As Task
+        If Linha Is Nothing OrElse Linha.Ordem = 0 Then
+            Cobranca.Lista_Passos_Conta = New ObservableCollection(Of View_Financeiro_Cobranca_Passos)
+            Return Task.CompletedTask
+        End If
+        Return Cobranca.Ler_Itens_Passos_Cobranca_Conta(Linha.Ordem, Linha.Ordem_Filial, Linha.Tipo)
+    End Function
+
     Private _Permissoes As Permissoes_Lancamento_Contas
 
     ''' <summary>What the employee logged in may do on the entry (read on first use).</summary>
