@@ -2,13 +2,11 @@
 ' under the header Title, through CellContentTemplate when one is given (else as text in CellContentStringFormat), and
 ' edits it with its CellEditor's EditTemplate (else a text box) unless it is ReadOnly.
 Public Class Column
-    Inherits DataGridColumn
+    Inherits ColumnBase
 
     Public Shared ReadOnly FieldNameProperty As DependencyProperty = DependencyProperty.Register("FieldName", GetType(String), GetType(Column), New PropertyMetadata(Nothing, AddressOf FieldName_Alterado))
-    Public Shared ReadOnly TitleProperty As DependencyProperty = DependencyProperty.Register("Title", GetType(Object), GetType(Column), New PropertyMetadata(Nothing, AddressOf Title_Alterado))
     Public Shared ReadOnly CellContentTemplateProperty As DependencyProperty = DependencyProperty.Register("CellContentTemplate", GetType(DataTemplate), GetType(Column))
     Public Shared ReadOnly CellEditorProperty As DependencyProperty = DependencyProperty.Register("CellEditor", GetType(CellEditor), GetType(Column))
-    Public Shared ReadOnly ReadOnlyProperty As DependencyProperty = DependencyProperty.Register("ReadOnly", GetType(Boolean), GetType(Column), New PropertyMetadata(False, AddressOf ReadOnly_Alterado))
     Public Shared ReadOnly CellContentStringFormatProperty As DependencyProperty = DependencyProperty.Register("CellContentStringFormat", GetType(String), GetType(Column))
     Public Shared ReadOnly VerticalContentAlignmentProperty As DependencyProperty = DependencyProperty.Register("VerticalContentAlignment", GetType(VerticalAlignment), GetType(Column), New PropertyMetadata(VerticalAlignment.Center))
 
@@ -18,15 +16,6 @@ Public Class Column
         End Get
         Set(value As String)
             SetValue(FieldNameProperty, value)
-        End Set
-    End Property
-
-    Public Property Title As Object
-        Get
-            Return GetValue(TitleProperty)
-        End Get
-        Set(value As Object)
-            SetValue(TitleProperty, value)
         End Set
     End Property
 
@@ -45,15 +34,6 @@ Public Class Column
         End Get
         Set(value As CellEditor)
             SetValue(CellEditorProperty, value)
-        End Set
-    End Property
-
-    Public Property [ReadOnly] As Boolean
-        Get
-            Return CType(GetValue(ReadOnlyProperty), Boolean)
-        End Get
-        Set(value As Boolean)
-            SetValue(ReadOnlyProperty, value)
         End Set
     End Property
 
@@ -79,14 +59,6 @@ Public Class Column
         Dim Coluna = DirectCast(d, Column)
         Coluna.SortMemberPath = CStr(e.NewValue)
         If Coluna.Title Is Nothing Then Coluna.Header = e.NewValue
-    End Sub
-
-    Private Shared Sub Title_Alterado(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
-        DirectCast(d, Column).Header = e.NewValue
-    End Sub
-
-    Private Shared Sub ReadOnly_Alterado(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
-        DirectCast(d, Column).IsReadOnly = CBool(e.NewValue)
     End Sub
 
     ''' <summary>The binding of a cell to the row's field; an unbound column has none.</summary>
