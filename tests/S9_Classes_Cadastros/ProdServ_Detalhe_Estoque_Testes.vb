@@ -1,0 +1,22 @@
+Imports S9_Classes
+Imports Xunit
+
+Public Class ProdServ_Detalhe_Estoque_Testes
+
+    <Fact>
+    Public Sub Estoque_por_filial_e_cor_soma_entradas_tira_saidas_e_lista_toda_filial()
+        Dim Movimentacoes As New List(Of Classe_ProdServ_Detalhe_Estoque.Movimentacao) From {
+            New Classe_ProdServ_Detalhe_Estoque.Movimentacao With {.Ordem_Filial = 1, .Entrada_Saida = "E", .Ordem_Cor = 4, .Quantidade = 10},
+            New Classe_ProdServ_Detalhe_Estoque.Movimentacao With {.Ordem_Filial = 1, .Entrada_Saida = "S", .Ordem_Cor = 4, .Quantidade = 3.456D},
+            New Classe_ProdServ_Detalhe_Estoque.Movimentacao With {.Ordem_Filial = 1, .Entrada_Saida = "E", .Ordem_Cor = 5, .Quantidade = 2}}
+
+        Dim Linhas = Classe_ProdServ_Detalhe_Estoque.Saldos(Movimentacoes, {1, 2}, 9, 2)
+
+        Assert.Equal(3, Linhas.Count)
+        Assert.Equal(6.54D, Linhas.Single(Function(L) L.Ordem_Cor = 4).Estoque_Atual)
+        Assert.Equal(2D, Linhas.Single(Function(L) L.Ordem_Cor = 5).Estoque_Atual)
+        Assert.Equal(0D, Linhas.Single(Function(L) L.Ordem_Filial = 2).Estoque_Atual)
+        Assert.True(Linhas.All(Function(L) L.Ordem_Prod_Serv = 9))
+    End Sub
+
+End Class
