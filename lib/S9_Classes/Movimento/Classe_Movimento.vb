@@ -178,6 +178,16 @@ Public MustInherit Class Classe_Movimento
         End Get
     End Property
 
+    Private _Controlador_Documentos_Fiscais_Referenciados As Classe_Movimento_Documentos_Fiscais_Referenciados
+
+    ''' <summary>The fiscal documents the movement's note references (set its Ordem_Movimento to read them).</summary>
+    Public ReadOnly Property Controlador_Documentos_Fiscais_Referenciados As Classe_Movimento_Documentos_Fiscais_Referenciados
+        Get
+            If _Controlador_Documentos_Fiscais_Referenciados Is Nothing Then _Controlador_Documentos_Fiscais_Referenciados = New Classe_Movimento_Documentos_Fiscais_Referenciados
+            Return _Controlador_Documentos_Fiscais_Referenciados
+        End Get
+    End Property
+
     Private _Controlador_Dados_NFSe As Classe_Movimento_Dados_NFSe
 
     ''' <summary>The NFS-e data of the movement, read on first use.</summary>
