@@ -757,8 +757,7 @@ Partial Public Class Tela_Meta_Vendas
                                      Tela_Em_Si_Meta,
                                      B_Copiar_Meta,
                                      "",
-                                     Margem:=New Thickness(30, 25, 30, 25),
-                                     Objeto_Origem:=B_Copiar_Meta)
+                                     Padding_Raiz:=New Thickness(30, 25, 30, 25))
 
     End Sub
 
