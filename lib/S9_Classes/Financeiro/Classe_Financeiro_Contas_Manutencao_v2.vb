@@ -130,6 +130,11 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
                     .Ordem_Conta_Bancaria = Forma.Ordem_Conta_Bancaria, .Conta_Prevista = Forma.Conta_Prevista, .Tela_Origem = Tela_Origem.ToString(),
                     .Ordem_Formas_Recebimento_Pagamento_Origem = Registro.Ordem})
             Next
+            Dim Conta_Paga = Formas.Controlador_Conta_Paga_Cartao.Gerar_Conta(Primeira.Ordem_Filial, Registro.Ordem_Caixa, Data, Tela_Origem)
+            If Conta_Paga IsNot Nothing Then
+                Conta_Paga.Ordem_Formas_Recebimento_Pagamento_Origem = Registro.Ordem
+                Contas.Add(Conta_Paga)
+            End If
             Contexto.SaveChanges()
         End Using
         Return True

@@ -39,6 +39,8 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     Public ReadOnly Property Controlador_Cheques As Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2
     Public ReadOnly Property Controlador_Cartoes As Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2
     Public ReadOnly Property Controlador_Parcelamento As Classe_Formas_Recebimento_Pagamento_Parcela_v2
+    ''' <summary>The paid account a card settlement generates, written with the settlement when validated.</summary>
+    Public ReadOnly Property Controlador_Conta_Paga_Cartao As New Classe_Formas_Recebimento_Pagamento_Conta_Paga_Cartao
 
     Public ReadOnly Property Detalhe_Cli_For As New Detalhes_Sub_Tabela(Of Cli_For, Financeiro_Formas_Recebimento_Pagamento_v2)(Conexao, "Codigo", "Nome", "Ordem")
     Public ReadOnly Property Detalhe_Caixa As New Detalhes_Sub_Tabela(Of Caixas, Financeiro_Formas_Recebimento_Pagamento_v2)(Conexao, "Codigo", "Nome", "Ordem")
