@@ -549,7 +549,7 @@ Public Class Classe_ProdServ
 
     ''' <summary>
     ''' Reads again the content of a tab of the register (named after its panel: photos, promotions, fractioning, similar
-    ''' products; any other tab: the item's code fields) for the current item; False when there is no stored item.
+    ''' products, minimum and ideal stock; any other tab: the item's code fields) for the current item; False when there is no stored item.
     ''' </summary>
     Public Function Carregar_Conteudo_Abas(Nome_Aba As String) As Boolean
         If Linha Is Nothing OrElse Linha.Ordem = 0 Then Return False
@@ -562,6 +562,8 @@ Public Class Classe_ProdServ
             Controlador_Fracionamento.Pesquisar()
         ElseIf Nome.Contains("Similar") Then
             Controlador_Similares.Pesquisar()
+        ElseIf Nome.Contains("Estoque_Min") Then
+            Controlador_Estoque.Pesquisar()
         Else
             Envia_Propriedade_Detalhes(True)
         End If
@@ -581,6 +583,9 @@ Public Class Classe_ProdServ
         If _Controlador_Fotos IsNot Nothing AndAlso (_Controlador_Fotos.Ordem_Prod_Serv = 0 OrElse _Controlador_Fotos.Ordem_Prod_Serv = Linha.Ordem) Then
             _Controlador_Fotos.Ordem_Prod_Serv = Linha.Ordem
             _Controlador_Fotos.Gravar_Fotos()
+        End If
+        If _Controlador_Estoque IsNot Nothing AndAlso (_Controlador_Estoque.Ordem_Prod_Serv = 0 OrElse _Controlador_Estoque.Ordem_Prod_Serv = Linha.Ordem) Then
+            _Controlador_Estoque.Gravar(Linha.Ordem)
         End If
         If _Controlador_Fornecedor IsNot Nothing AndAlso (_Controlador_Fornecedor.Ordem_Prod_Serv = 0 OrElse _Controlador_Fornecedor.Ordem_Prod_Serv = Linha.Ordem) Then
             _Controlador_Fornecedor.Gravar(Linha.Ordem)
@@ -640,6 +645,17 @@ Public Class Classe_ProdServ
 
     ''' <summary>The last movements of the current product (the last movements screen sets it for the product shown).</summary>
     Public Property Controlador_Ultimas_Movimentacoes As Classe_ProdServ_Ultimas_Movimentacoes
+
+    Private _Controlador_Estoque As Classe_ProdServ_Estoque_Min_Ideal
+
+    ''' <summary>The minimum and ideal stock of the current product per branch (stock tab), read when its tab opens and written with it.</summary>
+    Public ReadOnly Property Controlador_Estoque As Classe_ProdServ_Estoque_Min_Ideal
+        Get
+            Dim Ordem = If(Linha Is Nothing, 0, Linha.Ordem)
+            If _Controlador_Estoque Is Nothing OrElse _Controlador_Estoque.Ordem_Prod_Serv <> Ordem Then _Controlador_Estoque = New Classe_ProdServ_Estoque_Min_Ideal(Ordem)
+            Return _Controlador_Estoque
+        End Get
+    End Property
 
     Private _Controlador_Fornecedor As Classe_ProdServ_Fornecedores
 
