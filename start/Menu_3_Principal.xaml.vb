@@ -120,6 +120,7 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Produtos Reservados", "Relatorio_Produtos_Reservados", Function() New Tela_Rel_Produtos_Reservados)
         Entrada(SubMenu_Relatorios, "Financeiro Geral", "Relatorio_Financeiro_Geral", Function() New Tela_Rel_Financeiro_Geral)
         Entrada(SubMenu_Relatorios, "Resumo Diário de Contas a Pagar e Receber", "Relatorio_Resumo_Contas_Pagar_Receber", Function() New Tela_Rel_Resumo_Contas_Pagar_Receber)
+        Entrada(SubMenu_Relatorios, "Cotações", "Relatorio_Cotacoes", Function() New Tela_Rel_Cotacoes)
         Entrada(SubMenu_Relatorios, "Extratos de Clientes e Fornecedores", "Relatorio_Documentos", Function() New Tela_Rel_Documentos)
         Menu_Principal.Movimento.Items.Add(SubMenu_Fiscal_SAT)
         Entrada(SubMenu_Fiscal_SAT, "Extrair Log", "SAT_Log", Function() New Tela_SAT_Log)

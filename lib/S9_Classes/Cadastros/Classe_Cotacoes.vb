@@ -68,6 +68,23 @@ Public Class Classe_Cotacoes
         Return False
     End Function
 
+    ''' <summary>
+    ''' Chooses the currency of that code and reads into Linha its quote in force on the date (the last one up to
+    ''' it); False when it has none.
+    ''' </summary>
+    Public Function Buscar_Cotacao(Codigo_Moeda As Object, Data As Date) As Boolean
+        Detalhe_Moeda.Valor_Chave = Codigo_Moeda
+        Dim Ordem_Moeda = CInt(If(Detalhe_Moeda.Valor_Salvar, 0))
+        If Ordem_Moeda = 0 Then Return False
+        Dim Ate = Data.Date
+        Dim Ordem As Integer
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Ordem = Contexto.Set(Of Cotacoes)().Where(Function(C) C.Ordem_Moeda = Ordem_Moeda AndAlso C.Data <= Ate).
+                OrderByDescending(Function(C) C.Data).Select(Function(C) C.Ordem).FirstOrDefault()
+        End Using
+        Return Ordem <> 0 AndAlso Acha1(CLng(Ordem))
+    End Function
+
     ''' <summary>Lists the last quotes of the chosen currency, the newest first.</summary>
     Public Sub Pesquisar_Ultimas()
         MyBase.Pesquisar()
