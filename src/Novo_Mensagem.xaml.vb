@@ -13,7 +13,7 @@ Imports S9_Utilitarios_Dados
 
 
 Partial Public Class UC_Escritorio_Mensagem_Nova_Mensagem
-    Inherits UserControl
+    Inherits JaltaRioTela_Acoplavel
     Implements INotifyPropertyChanged
 
     ''' <summary>

@@ -94,6 +94,17 @@ Public Class View_Mensagens
         End Set
     End Property
 
+    Private _Texto As String
+    ''' <summary>The plain text of the message (Texto_RTF without its formatting).</summary>
+    Public Property Texto As String
+        Get
+            Return _Texto
+        End Get
+        Set(value As String)
+            SetProperty(_Texto, value)
+        End Set
+    End Property
+
     Private _Data_Envio As Date
     Public Property Data_Envio As Date
         Get

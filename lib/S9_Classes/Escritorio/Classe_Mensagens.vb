@@ -349,6 +349,7 @@ Public Class Classe_Mensagens
         Dim Assunto = If(Original.Assunto, "")
         Mensagem.Assunto = If(Assunto.StartsWith(Prefixo), Assunto, Prefixo & Assunto)
         Mensagem.Texto_RTF = Original.Texto_RTF
+        Mensagem.Texto = Original.Texto
         Dim Usuario = Ordem_Usuario_Atual()
         Dim Destinatarios As New List(Of Integer)
         Select Case Tipo
@@ -381,11 +382,11 @@ Public Class Classe_Mensagens
     End Sub
 
     ''' <summary>Keeps the message being written in the user's drafts (recipients are kept with it, without copies).</summary>
-    Public Sub Gravar_Rascunho(Mensagem As View_Mensagens)
+    Public Function Gravar_Rascunho(Mensagem As View_Mensagens) As Task
         Dim Copias As New List(Of View_Mensagens_Funcionarios) From {
             New View_Mensagens_Funcionarios With {.Ordem_Funcionario = Ordem_Usuario_Atual(), .Pasta = Nome_Pasta(Pastas_Basicas_Mensagem.Rascunho), .Lida = True}}
-        Gravar_Mensagem(Mensagem, Copias)
-    End Sub
+        Return Task.Run(Sub() Gravar_Mensagem(Mensagem, Copias))
+    End Function
 
     Private Shared Function Destinatarios_Da(Mensagem As View_Mensagens) As List(Of View_Mensagens_Funcionarios)
         Dim Lista = If(Mensagem.NView_Mensagens_Funcionarios, Mensagem.View_Mensagens_Funcionarios)
@@ -410,6 +411,7 @@ Public Class Classe_Mensagens
             Linha_Gravar.Ordem_Funcionario = Ordem_Usuario_Atual()
             Linha_Gravar.Assunto = Mensagem.Assunto
             Linha_Gravar.Texto_RTF = Mensagem.Texto_RTF
+            Linha_Gravar.Texto = Mensagem.Texto
             Linha_Gravar.Urgente = Mensagem.Urgente
             Linha_Gravar.Data_Envio = Contexto.MSSQL_GetDate()
             For Each Copia In Copias
