@@ -10,6 +10,12 @@ Public Class Tela_Busca_Simples
     ''' an empty string and those labels stay blank.</summary>
     Public Shared ReadOnly Property Recursos As New Tabela_Recursos
 
+    ''' <summary>Gives Elemento the focus once the screen has finished what it is doing (after the search closes).</summary>
+    Public Shared Sub Seta_Objeto_Foco(Elemento As UIElement)
+        If Elemento Is Nothing Then Exit Sub
+        Elemento.Dispatcher.BeginInvoke(Sub() Elemento.Focus(), Windows.Threading.DispatcherPriority.Input)
+    End Sub
+
     Public Class Tabela_Recursos
         Default Public ReadOnly Property Item(Numero As Integer) As String
             Get

@@ -799,6 +799,23 @@ Partial Public Class CustomerSupplierDetailsView
     End Sub
 
     ''' <summary>
+    ''' Colours the left border of the SPC mark by the record's credit restriction (Status_SPC): red when it has a
+    ''' restriction (1), yellow while it awaits analysis (2), green when it has none.
+    ''' </summary>
+    Public Sub Cores_Dos_Icones_Esquerdos()
+
+        Dim Cor As Brush
+        Select Case Tela_Pai.Controlador_Cli_For.Linha.Status_SPC
+            Case 1 : Cor = Brushes.Red
+            Case 2 : Cor = Brushes.Gold
+            Case Else : Cor = Brushes.Green
+        End Select
+        SPC.BorderBrush = Cor
+        SPC.BorderThickness = New Thickness(3, 0, 0, 0)
+
+    End Sub
+
+    ''' <summary>
     ''' A code that is 0 or Nothing shows the warning icon. Ordem_Cidade is copied to Linha in both
     ''' cases.
     ''' </summary>

@@ -170,7 +170,7 @@ Public Class UC_Cli_For_Cobranca
         Dim Cod_Ibge = Tela_Pai.Controlador_Cli_For.Controlador_Cidade_Cobranca.Codigo_Cidade_IBGE
         ' A zero or missing official city code shows the warning icon; any other code shows the OK
         ' icon.
-        If Cod_Ibge = 0 Or Cod_Ibge Is Nothing Then
+        If Cod_Ibge = 0 Then
             Exibe_Icone_IBGE_Atencao()
         Else
             Exibe_Icone_IBGE_Ok()

@@ -86,17 +86,16 @@ Public Class UC_Funcionarios_Seguranca
 
             Case "COPIAR_PARA_ALGUNS"
 
-                Me._Pesquisa_Funcionarios = New Tela_Busca_Simples(Of S9DbContext, Funcionarios, Funcionarios, Classe_Funcionarios, Tela_Funcionarios)(Titulo_Busca:="Funcionários - Busca",
-                                                                                                                                                         Links_Navegacao:={"Busca_Simples_Funcionarios",
+                Me._Pesquisa_Funcionarios = New Tela_Busca_Simples(Of S9DbContext, Funcionarios, Funcionarios, Classe_Funcionarios, Tela_Funcionarios)(Titulo:="Funcionários - Busca",
+                                                                                                                                                         Nomes_Templates:={"Busca_Simples_Funcionarios",
                                                                                                                                                                            "Busca_Media_Funcionarios"},
-                                                                                                                                                         Estilo_Borda_Tela_Navegador:="Estilo_Expander_Busca_Movimento",
-                                                                                                                                                         Estilo_Borda_Tela_Principal:="Estilo_Borda_Externa_Movimento",
-                                                                                                                                                         Filtro:=New Tela_Funcionarios_Busca_Filtro,
-                                                                                                                                                         Titulo_Botao_Navegacao:="Últimos Acessados",
+                                                                                                                                                         Nome_Estilo_Expander_Busca:="Estilo_Expander_Busca_Movimento",
+                                                                                                                                                         Nome_Estilo_Borda_Externa:="Estilo_Borda_Externa_Movimento",
+                                                                                                                                                         UserControl_Filtro:=New Tela_Funcionarios_Busca_Filtro,
+                                                                                                                                                         Ultimos_Acessados_Titulo:="Últimos Acessados",
                                                                                                                                                          Controlador:=New Classe_Funcionarios(Filtrar:=True),
-                                                                                                                                                         Versao_Tela:=Ambiente.Versao_Shop.B,
-                                                                                                                                                         Mostrar_Barra_Busca:=True,
-                                                                                                                                                         Campo_Busca_Padrao:="Nome_Pesquisa")
+                                                                                                                                                         Versao_Shop:=Ambiente.Versao_Shop.B,
+                                                                                                                                                         Nome_Campo_Relevante:="Nome_Pesquisa")
 
                 Me._Pesquisa_Funcionarios.Controlador.Controlador_Filtro = New Classe_Configuracoes_Filtros_Funcionarios(Filtrar:=True)
 

@@ -65,6 +65,13 @@ Public Module Arvore_Visual
     End Function
 
     ''' <summary>
+    ''' The descendants of Elemento that are of Tipo (or implement it), in tree order.
+    ''' </summary>
+    Public Function Localiza_Visual_Child(Elemento As DependencyObject, Tipo As Type) As IEnumerable(Of DependencyObject)
+        Return Localiza_Visual_Children_Recursivo(Elemento, Tipo)
+    End Function
+
+    ''' <summary>
     ''' The direct visual children of Elemento that are of Tipo (or implement it).
     ''' </summary>
     Public Function Localiza_Visual_Children(Elemento As DependencyObject, Tipo As Type, Optional Filtro As Func(Of DependencyObject, Boolean) = Nothing) As IEnumerable(Of DependencyObject)

@@ -13,6 +13,25 @@ Namespace Global.S9_Ambiente.Enumerador.Listas
             End Get
         End Property
 
+        ''' <summary>
+        ''' The kinds of an individual customer (Cli_For.Fisica_Juridica_Tipo when Fisica_Juridica is "F"):
+        ''' a final consumer or a rural producer.
+        ''' </summary>
+        Public ReadOnly Property Lista_Fisica_Juridica_Tipo_Cliente_Fisica As New Lista_Combo From {
+            New Enum_Combo("C", "C", "Consumidor final", Nothing),
+            New Enum_Combo("P", "P", "Produtor rural", Nothing)}
+
+        ''' <summary>
+        ''' The kinds of a company customer (Cli_For.Fisica_Juridica_Tipo when Fisica_Juridica is "J"), as the
+        ''' invoice tells the recipient's ICMS standing: a taxpayer, an exempt taxpayer, not a taxpayer, or a
+        ''' public body.
+        ''' </summary>
+        Public ReadOnly Property Lista_Fisica_Juridica_Tipo_Cliente_Juridica As New Lista_Combo From {
+            New Enum_Combo("C", "C", "Contribuinte do ICMS", Nothing),
+            New Enum_Combo("I", "I", "Contribuinte isento", Nothing),
+            New Enum_Combo("N", "N", "Não contribuinte", Nothing),
+            New Enum_Combo("O", "O", "Órgão público", Nothing)}
+
     End Module
 
 End Namespace

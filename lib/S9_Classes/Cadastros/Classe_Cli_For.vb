@@ -272,6 +272,63 @@ Public Class Classe_Cli_For
         Valor_Ultima_Compra = If(Ultima Is Nothing, 0, Ultima.Preco_Final_Somado)
     End Sub
 
+    Private _Data_Cadastro As Date?
+    Private _Funcionario_Cadastrou As String = ""
+
+    ''' <summary>When the row was registered (Carrega_Dados_Funcionario_Cadastrou; Nothing when unknown).</summary>
+    Public Property Data_Cadastro As Date?
+        Get
+            Return _Data_Cadastro
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data_Cadastro, value)
+        End Set
+    End Property
+
+    ''' <summary>The nickname of the employee who registered the row ("" when unknown).</summary>
+    Public Property Funcionario_Cadastrou As String
+        Get
+            Return _Funcionario_Cadastrou
+        End Get
+        Set(value As String)
+            SetProperty(_Funcionario_Cadastrou, value)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Reads when and by whom the row was registered, from the log the register writes when it saves a new
+    ''' customer/supplier (module Clientes, action Inclusao, naming the record by its Ordem).
+    ''' </summary>
+    Public Sub Carrega_Dados_Funcionario_Cadastrou()
+        Data_Cadastro = Nothing
+        Funcionario_Cadastrou = ""
+        Dim Ordem = If(Linha Is Nothing, 0, Linha.Ordem)
+        If Ordem = 0 Then Exit Sub
+        Dim Modulo = Funcoes_Util_Dados.Modulo_Log.Clientes.ToString()
+        Dim Acao = Funcoes_Util_Dados.Tipo_Log.Inclusao.ToString()
+        Dim Registro = "[Registro " & Ordem.ToString()
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Inclusao = Contexto.Set(Of Log_Geral)().AsNoTracking().
+                Where(Function(L) L.Modulo = Modulo AndAlso L.Acao = Acao AndAlso L.Descricao.Contains(Registro)).
+                OrderBy(Function(L) L.Data_Hora).ToList().
+                FirstOrDefault(Function(L) L.Descricao.Contains(Registro & " ") OrElse L.Descricao.Contains(Registro & "]"))
+            If Inclusao Is Nothing Then Exit Sub
+            Data_Cadastro = Inclusao.Data_Hora
+            Dim Funcionario = Contexto.Set(Of Funcionarios)().AsNoTracking().FirstOrDefault(Function(F) F.Ordem = Inclusao.Ordem_Funcionario)
+            If Funcionario IsNot Nothing Then Funcionario_Cadastrou = Funcionario.Apelido
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Sets the property Propriedade of this controller to Valor, when it has one, and tells the screen it changed
+    ''' (the register sends Foco_Aba, 0 to bring the focus back to its first tab).
+    ''' </summary>
+    Public Overloads Sub Envia_Propriedade_Alterada(Propriedade As String, Valor As Object)
+        Dim Info = Me.GetType().GetProperty(Propriedade)
+        If Info IsNot Nothing AndAlso Info.CanWrite Then Info.SetValue(Me, Valor, Nothing)
+        Envia_Propriedade_Alterada(Propriedade)
+    End Sub
+
     ''' <summary>The city typed for the main address, checked by VerificaCidadeCadastrada.</summary>
     Public Property Cidade As String
 

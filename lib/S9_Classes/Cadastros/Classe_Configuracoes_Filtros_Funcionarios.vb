@@ -25,11 +25,11 @@ Public Class Classe_Configuracoes_Filtros_Funcionarios
     End Property
 
     ''' <summary>
-    ''' Carregar: the filters start from those the user stored for the employee search; otherwise
+    ''' Filtrar: the filters start from those the user stored for the employee search; otherwise
     ''' from the defaults, for this search only.
     ''' </summary>
-    Public Sub New(Carregar As Boolean)
-        Me.New(Nome_Tela_Padrao, Carregar)
+    Public Sub New(Filtrar As Boolean)
+        Me.New(Nome_Tela_Padrao, Filtrar)
     End Sub
 
     Public Sub New(Nome_Tela As String, Optional Carregar As Boolean = True)

@@ -17,12 +17,12 @@ Public Class Classe_Funcionarios
 
     ''' <summary>
     ''' FoiCriadoPelaClasseBase: made by another controller, which opens no filter of its own for it.
-    ''' StartandoAutomatico: the user's search filters are read at once; otherwise on first use.
+    ''' StartandoAutomatico (or Filtrar): the user's search filters are read at once; otherwise on first use.
     ''' </summary>
-    Public Sub New(Optional FoiCriadoPelaClasseBase As Boolean = False, Optional StartandoAutomatico As Boolean = False)
+    Public Sub New(Optional FoiCriadoPelaClasseBase As Boolean = False, Optional StartandoAutomatico As Boolean = False, Optional Filtrar As Boolean = False)
         MyBase.New(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
         Me.FoiCriadoPelaClasseBase = FoiCriadoPelaClasseBase
-        If StartandoAutomatico Then Controlador_Filtro = New Classe_Configuracoes_Filtros_Funcionarios(True)
+        If StartandoAutomatico OrElse Filtrar Then Controlador_Filtro = New Classe_Configuracoes_Filtros_Funcionarios(True)
     End Sub
 
     ''' <summary>
