@@ -586,6 +586,21 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
         _Linha.Valor_Total = Total_Geral
     End Sub
 
+    ''' <summary>
+    ''' Opens the list of the customers' cheques passed on in this payment (Lista_Cheques_Cliente): number, customer,
+    ''' description, due date and value, with whom they were passed on to and the day.
+    ''' </summary>
+    Public Sub Abrir_Relatorio_Cheques_Repassados()
+        If Lista_Cheques_Cliente.Count = 0 Then Exit Sub
+        Dim Modelo As New Modelo_Relatorio("Cheques Repassados")
+        Modelo.Coluna("Cheque_Numero", "Cheque").Coluna("Codigo_Cliente", "Cliente").Coluna("Descricao", "Descrição").
+            Coluna("Data_Vencimento", "Vencimento", "dd/MM/yyyy").Coluna("Valor_Total", "Valor", "#,##0.00", True)
+        Modelo.Filtro("Repassados a", If(Detalhe_Cli_For.Valor_Detalhe, ""))
+        Modelo.Filtro("Data", If(_Data_Recebimento_Pagamento, Date.Today), "dd/MM/yyyy")
+        Modelo.DataSource = Lista_Cheques_Cliente.ToList()
+        Relatorio.Abrir1(Modelo, Titulo_Janela:="Cheques Repassados")
+    End Sub
+
     ''' <summary>Checks the partial settlement: something must have been paid and something must be missing.</summary>
     Public Sub Validar_Tela_Parcial()
         If Valor_Pago_Recebido_Calculado <= 0 Then Throw New Campo_Obrigatorio_Branco("Valor")
