@@ -15,7 +15,7 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
     Inherits BindableBase
     Implements IDisposable
 
-    Private ReadOnly _Conexao As String
+    Private _Conexao As String
     Private ReadOnly _Caminho_ArqID As String
     Private ReadOnly _Contexto_Externo As Boolean
     Private _Contexto_Linha As Contexto
@@ -69,6 +69,18 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
             Return _Conexao
         End Get
     End Property
+
+    ''' <summary>
+    ''' Works on another database from now on (the offline one when the main one cannot be reached):
+    ''' the contexts opened are dropped and the next ones open on Conexao.
+    ''' </summary>
+    Public Sub Trocar_Conexao(Conexao As String)
+        If _Contexto_Externo OrElse Conexao = _Conexao Then Exit Sub
+        Descartar_Contexto_Linha()
+        If _Contexto_Lista IsNot Nothing Then _Contexto_Lista.Dispose()
+        _Contexto_Lista = Nothing
+        _Conexao = Conexao
+    End Sub
 
     Public ReadOnly Property Caminho_ArqID As String
         Get

@@ -336,6 +336,35 @@ Public MustInherit Class Classe_Movimento
     End Function
 #End Region
 
+#Region "Conexão"
+    ''' <summary>Whether the database of the connection given answers (it is opened and closed at once).</summary>
+    Public Function Existe_Conexao(Conexao As String) As Boolean
+        If String.IsNullOrWhiteSpace(Conexao) Then Return False
+        Try
+            Dim Dados As New SqlClient.SqlConnectionStringBuilder(Conexao) With {.ConnectTimeout = 5}
+            Using Conexao_Teste As New SqlClient.SqlConnection(Dados.ConnectionString)
+                Conexao_Teste.Open()
+            End Using
+            Return True
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Makes the movement and the controllers it has opened work on the database of the connection given (the
+    ''' offline database when the main one cannot be reached).
+    ''' </summary>
+    Public Sub Trocar_Conexao_Controladores(Conexao As String)
+        Trocar_Conexao(Conexao)
+        For Each Controlador As Object In {_Controlador_Operacoes, _Controlador_Cli_For, _Controlador_Comissionado, _Controlador_Vendedor_1,
+                                           _Controlador_Vendedor_2, _Controlador_Operador, _Controlador_Documentos_Fiscais, _Controlador_DAV,
+                                           _Controlador_Documentos_Fiscais_Referenciados, _Controlador_Dados_NFSe}
+            If Controlador IsNot Nothing Then Controlador.Trocar_Conexao(Conexao)
+        Next
+    End Sub
+#End Region
+
 #Region "Tipo"
     Public ReadOnly Property Tipo_Tela As S9_Ambiente.Enumerador.Movimento.Telas.Telas_Movimento
         Get

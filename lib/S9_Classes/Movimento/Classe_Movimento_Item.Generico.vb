@@ -24,13 +24,13 @@ Public Class Classe_Movimento_Item(Of Tipo_Linha As Movimento_Item)
         End Get
     End Property
 
-    Public ReadOnly Property Lista_Sem_Excluidos_Tipo As List(Of Tipo_Linha)
+    Public Shadows ReadOnly Property Lista_Sem_Excluidos_Tipo As List(Of Tipo_Linha)
         Get
             Return Lista_Sem_Excluidos.Cast(Of Tipo_Linha).ToList
         End Get
     End Property
 
-    Public ReadOnly Property Lista_Produtos_Sem_Excluidos_Tipo As List(Of Tipo_Linha)
+    Public Shadows ReadOnly Property Lista_Produtos_Sem_Excluidos_Tipo As List(Of Tipo_Linha)
         Get
             Return Lista_Produtos_Sem_Excluidos.Cast(Of Tipo_Linha).ToList
         End Get

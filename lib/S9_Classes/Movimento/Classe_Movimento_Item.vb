@@ -74,6 +74,20 @@ Public MustInherit Class Classe_Movimento_Item
         End Get
     End Property
 
+    ''' <summary>The items not marked as deleted, as a list of its own (the typed item lists shadow it).</summary>
+    Public ReadOnly Property Lista_Sem_Excluidos_Tipo As List(Of Movimento_Item)
+        Get
+            Return Lista_Sem_Excluidos
+        End Get
+    End Property
+
+    ''' <summary>The products not marked as deleted, as a list of its own (the typed item lists shadow it).</summary>
+    Public ReadOnly Property Lista_Produtos_Sem_Excluidos_Tipo As List(Of Movimento_Item)
+        Get
+            Return Lista_Produtos_Sem_Excluidos
+        End Get
+    End Property
+
     Public ReadOnly Property Lista_Produtos As List(Of Movimento_Item)
         Get
             Return _Lista.Where(Function(I) Not E_Servico(I)).ToList
