@@ -177,7 +177,7 @@ Public Class UC_Movimento_Troca_Vendedor
                     Mensagem_Erro = $"Esta {Controlador_Movimento.Entrada_Saida_Minusculo} já utiliza o operador selecionado."
                 ElseIf String.IsNullOrWhiteSpace(Vendedor_Senha.Password) Then
                     Mensagem_Erro = "Informe a senha"
-                ElseIf Not Vendedor_Senha.Password = Vendedor.Senha.Descrip_Texto2 Then
+                ElseIf Not Classe_Login.Senha_Confere(Vendedor.Senha, Vendedor_Senha.Password) Then
                     Mensagem_Erro = "Senha incorreta."
                 End If
             Else
@@ -208,7 +208,7 @@ Public Class UC_Movimento_Troca_Vendedor
             End If
 
 
-            Exibir(Container, Container_Desabilitar, "Atenção", Mensagem_Erro, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno,
+            Dialogo.Exibir(Container, Container_Desabilitar, "Atenção", Mensagem_Erro, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno,
                    Nothing, Controle_Aviso, Nothing, "", TextAlignment.Center, False, True, False)
             Exit Sub
         End If
