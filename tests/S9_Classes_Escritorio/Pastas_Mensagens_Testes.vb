@@ -26,4 +26,19 @@ Public Class Pastas_Mensagens_Testes
         Assert.Equal(7, Minhas.Total)
     End Sub
 
+    <Fact>
+    Public Sub Arvore_Do_Escritorio_Conta_As_Nao_Lidas_E_Poe_As_Pastas_Do_Usuario_Sob_Minhas_Pastas()
+        Dim Estrutura = Classe_Mensagens.Estrutura({
+            New Classe_Mensagens.Pasta_Gerenciador With {.Pasta = "Meu E-mail", .Quantidade = 3},
+            New Classe_Mensagens.Pasta_Gerenciador With {.Pasta = "Bancos", .Quantidade = 1}}, {"Bancos", "Agenda"})
+
+        Dim Entrada = Estrutura.Itens.First()
+        Assert.Equal("Meu E-mail", Entrada.Pasta)
+        Assert.True(Entrada.Mostrar_Contador)
+        Assert.False(Estrutura.Itens.Single(Function(P) P.Pasta = "Lixeira").Mostrar_Contador)
+        Dim Minhas = Estrutura.Itens.Last()
+        Assert.Equal({"Agenda", "Bancos"}, Minhas.Itens.Select(Function(P) P.Pasta))
+        Assert.Equal(1, Minhas.Quantidade)
+    End Sub
+
 End Class

@@ -145,6 +145,10 @@ Public Class Classe_Mensagens
         Dim Consulta = Contexto_Pesquisa.Set(Of View_Mensagens)().Include("View_Mensagens_Funcionarios").
             Where(Function(M) M.View_Mensagens_Funcionarios.Any(Function(C) C.Ordem_Funcionario = Funcionario AndAlso C.Pasta = Pasta))
         If Texto <> "" Then Consulta = Consulta.Where(Function(M) M.Assunto.Contains(Texto))
+        Dim Remetente = CInt(Val(If(Detalhe_Funcionario_Envio_Filtro.Valor_Salvar, 0)))
+        Dim Destinatario = CInt(Val(If(Detalhe_Funcionario_Recebimento_Filtro.Valor_Salvar, 0)))
+        If Remetente <> 0 Then Consulta = Consulta.Where(Function(M) M.Ordem_Funcionario = Remetente)
+        If Destinatario <> 0 Then Consulta = Consulta.Where(Function(M) M.View_Mensagens_Funcionarios.Any(Function(C) C.Ordem_Funcionario = Destinatario AndAlso C.Ordem_Funcionario <> M.Ordem_Funcionario))
         Return Consulta.OrderByDescending(Function(M) M.Data_Envio).ThenByDescending(Function(M) M.Ordem)
     End Function
 
@@ -252,17 +256,18 @@ Public Class Classe_Mensagens
     End Sub
 
     ''' <summary>Deletes the user's copies in the trash.</summary>
-    Public Function Limpa_Lixeira() As Task
+    Public Function Limpa_Lixeira() As Task(Of Boolean)
         Dim Funcionario = Ordem_Usuario_Atual()
         Dim Lixeira = Nome_Pasta(Pastas_Basicas_Mensagem.Lixeira)
-        Return Task.Run(Sub()
+        Return Task.Run(Function()
                             Using Contexto = Novo_Contexto()
                                 Dim Copias = Contexto.Set(Of View_Mensagens_Funcionarios)().Where(Function(C) C.Ordem_Funcionario = Funcionario AndAlso C.Pasta = Lixeira).ToList()
                                 Contexto.Set(Of View_Mensagens_Funcionarios)().RemoveRange(Copias)
                                 Contexto.SaveChanges()
                                 Apagar_Sem_Copias(Contexto)
                             End Using
-                        End Sub)
+                            Return True
+                        End Function)
     End Function
 
     Public Function Alternar_Mensagens_Marcadas(Mensagens As IEnumerable(Of View_Mensagens), Marcar As Boolean) As Task
@@ -424,12 +429,149 @@ Public Class Classe_Mensagens
 
 #End Region
 
+#Region "Tela do escritório"
+
+    ''' <summary>The folders tree of the office messages screen (Itens) and whether it shows.</summary>
+    Public Class Estrutura_Pastas
+        Public Property Itens As New ObservableCollection(Of Pasta_Gerenciador)
+        Public Property Mostrar_Navegador_TreeView As Boolean = True
+    End Class
+
+    Private _Estrutura_Escritorio_Mensagens As New Estrutura_Pastas
+
+    Public ReadOnly Property Estrutura_Escritorio_Mensagens As Estrutura_Pastas
+        Get
+            Return _Estrutura_Escritorio_Mensagens
+        End Get
+    End Property
+
+    ''' <summary>The basic folders, then Minhas Pastas holding the user's own folders, each with its unread messages.</summary>
+    Public Shared Function Estrutura(Nao_Lidas As IEnumerable(Of Pasta_Gerenciador), Pastas_Proprias As IEnumerable(Of String)) As Estrutura_Pastas
+        Dim Quantidades = Nao_Lidas.GroupBy(Function(P) P.Pasta).ToDictionary(Function(G) G.Key, Function(G) G.Sum(Function(P) P.Quantidade))
+        Dim Qtde = Function(Nome As String) If(Quantidades.ContainsKey(Nome), Quantidades(Nome), 0)
+        Dim Resultado As New Estrutura_Pastas
+        For Each Nome In [Enum].GetValues(GetType(Pastas_Basicas_Mensagem)).Cast(Of Pastas_Basicas_Mensagem)().Select(Function(P) Nome_Pasta(P)).Distinct()
+            Resultado.Itens.Add(New Pasta_Gerenciador With {.Pasta = Nome, .Quantidade = Qtde(Nome)})
+        Next
+        Dim Minhas As New Pasta_Gerenciador With {.Pasta = "Minhas Pastas"}
+        For Each Nome In Pastas_Proprias.Distinct().OrderBy(Function(N) N)
+            Minhas.Itens.Add(New Pasta_Gerenciador With {.Pasta = Nome, .Quantidade = Qtde(Nome)})
+        Next
+        Minhas.Quantidade = Minhas.Itens.Sum(Function(P) P.Quantidade)
+        Resultado.Itens.Add(Minhas)
+        Return Resultado
+    End Function
+
+    ''' <summary>Builds the folders tree of the user with his unread messages.</summary>
+    Public Sub Monta_Estrutura_Pastas()
+        Dim Funcionario = Ordem_Usuario_Atual()
+        Dim Nao_Lidas = Contexto_Linha.Set(Of View_Mensagens_Funcionarios)().Where(Function(C) C.Ordem_Funcionario = Funcionario AndAlso Not C.Lida).
+            GroupBy(Function(C) C.Pasta).Select(Function(G) New With {.Pasta = G.Key, .Quantidade = G.Count()}).ToList()
+        Dim Proprias = Contexto_Linha.Set(Of Funcionarios_Pastas_Mensagens)().Where(Function(P) P.Ordem_Funcionario = Funcionario).Select(Function(P) P.Nome).ToList()
+        _Estrutura_Escritorio_Mensagens = Estrutura(Nao_Lidas.Select(Function(P) New Pasta_Gerenciador With {.Pasta = P.Pasta, .Quantidade = P.Quantidade}), Proprias)
+        Envia_Propriedade_Alterada("Estrutura_Escritorio_Mensagens")
+    End Sub
+
+    ''' <summary>
+    ''' Lists the user's messages of the folder listed, from the sender and to the recipient chosen as filters, and
+    ''' builds the folders tree again. Validar_Filtros: a sender or recipient code typed must be found.
+    ''' </summary>
+    Public Async Function Pesquisa_Mensagens(Validar_Filtros As Boolean) As Task(Of Boolean)
+        If Validar_Filtros Then
+            If Not String.IsNullOrWhiteSpace(CStr(Detalhe_Funcionario_Envio_Filtro.Valor_Chave)) AndAlso Val(If(Detalhe_Funcionario_Envio_Filtro.Valor_Salvar, 0)) = 0 Then Throw New Campo_Incorreto("Remetente", "Funcionário remetente não encontrado.")
+            If Not String.IsNullOrWhiteSpace(CStr(Detalhe_Funcionario_Recebimento_Filtro.Valor_Chave)) AndAlso Val(If(Detalhe_Funcionario_Recebimento_Filtro.Valor_Salvar, 0)) = 0 Then Throw New Campo_Incorreto("Destinatário", "Funcionário destinatário não encontrado.")
+        End If
+        _Ordem_Funcionario_Pesquisa = Ordem_Usuario_Atual()
+        Await Task.Run(Sub()
+                           Executa_Pesquisa(Monta_Query_Pro(Contexto_Lista), 1, Atualizar:=True)
+                           Preparar_Lista()
+                       End Sub)
+        Monta_Estrutura_Pastas()
+        Return True
+    End Function
+
+    ''' <summary>Lists the messages of the folder chosen in the tree.</summary>
+    Public Function Pesquisar_Conteudo_Pasta(Pasta As Funcionarios_Pastas_Mensagens) As Task(Of Boolean)
+        If Pasta IsNot Nothing Then Pasta_Atual = Pasta.Nome
+        Return Pesquisa_Mensagens(False)
+    End Function
+
+    ''' <summary>Moves the user's copies of the messages (the marked ones stay) to the folder and lists the folder again.</summary>
+    Public Async Function Alterar_Pasta(Pasta As String, Mensagens As IEnumerable(Of View_Mensagens)) As Task(Of Boolean)
+        Await Altera_Pasta_Mensagens(Nao_Marcadas(Mensagens), Pasta)
+        Return Await Pesquisa_Mensagens(False)
+    End Function
+
+    ''' <summary>Sends the message to the trash (deletes it when it is there already) and lists the folder again.</summary>
+    Public Function Excluir_Mensagem(Mensagem As View_Mensagens) As Task(Of Boolean)
+        Return Excluir_Mensagem({Mensagem})
+    End Function
+
+    ''' <summary>Sends the messages (the marked ones stay) to the trash, or deletes them there, and lists the folder again.</summary>
+    Public Async Function Excluir_Mensagem(Mensagens As IEnumerable(Of View_Mensagens)) As Task(Of Boolean)
+        Await Exclui_Mensagens(Nao_Marcadas(Mensagens))
+        Return Await Pesquisa_Mensagens(False)
+    End Function
+
+    Private Function Nao_Marcadas(Mensagens As IEnumerable(Of View_Mensagens)) As List(Of View_Mensagens)
+        Return Mensagens.Where(Function(M) Copia_Usuario(M) Is Nothing OrElse Not Copia_Usuario(M).Marcada).ToList()
+    End Function
+
+    ''' <summary>Turns the mark of the user's copy of the message over.</summary>
+    Public Async Function Alterar_Marcadas(Mensagem As View_Mensagens) As Task(Of Boolean)
+        Dim Copia = Copia_Usuario(Mensagem)
+        Await Alternar_Mensagem_Marcada(Mensagem, Copia Is Nothing OrElse Not Copia.Marcada)
+        Return True
+    End Function
+
+    Public Async Function Marcar_Desmarcar_Mensagem(Mensagem As View_Mensagens, Valor As Boolean) As Task(Of Boolean)
+        Await Alternar_Mensagem_Marcada(Mensagem, Valor)
+        Return True
+    End Function
+
+    ''' <summary>Turns the user's copy of the message read or unread; the unread counts of the tree follow.</summary>
+    Public Async Function Alterar_Lidas(Mensagem As View_Mensagens) As Task(Of Boolean)
+        Dim Copia = Copia_Usuario(Mensagem)
+        Await Alternar_Mensagens_Lidas({Mensagem}, Copia Is Nothing OrElse Not Copia.Lida)
+        Monta_Estrutura_Pastas()
+        Return True
+    End Function
+
+    ''' <summary>Prints the message.</summary>
+    Public Async Function Imprimir_Mensagem(Mensagem As View_Mensagens) As Task(Of Boolean)
+        Dim Relatorio_Mensagem As New Classe_Mensagens_Relatorio
+        Await Task.Run(Sub() Relatorio_Mensagem.Pesquisa_Mensagens(True, Mensagem.Ordem))
+        Relatorio_Mensagem.Abrir_Relatorios()
+        Return True
+    End Function
+
+    ''' <summary>Clears the search filters (sender, recipient).</summary>
+    Public Sub Limpa_Propriedades()
+        For Each Filtro In {Detalhe_Funcionario_Envio_Filtro, Detalhe_Funcionario_Recebimento_Filtro}
+            Filtro.Desabilita_Buscas = True
+            Filtro.Valor_Salvar = Nothing
+            Filtro.Valor_Chave = Nothing
+            Filtro.Valor_Detalhe = Nothing
+            Filtro.Desabilita_Buscas = False
+        Next
+    End Sub
+
+#End Region
+
 #Region "Manutenção"
 
     ''' <summary>A folder of an employee with how many messages it holds, for the maintenance screen.</summary>
     Public Class Pasta_Gerenciador
         Public Property Pasta As String
         Public Property Quantidade As Integer
+        ''' <summary>The folders under it (the employee's own folders under Minhas Pastas).</summary>
+        Public Property Itens As New ObservableCollection(Of Pasta_Gerenciador)
+        ''' <summary>Whether its count shows (it has unread messages).</summary>
+        Public ReadOnly Property Mostrar_Contador As Boolean
+            Get
+                Return Quantidade > 0
+            End Get
+        End Property
     End Class
 
     ''' <summary>The folders of the employee whose messages are kept or deleted.</summary>
