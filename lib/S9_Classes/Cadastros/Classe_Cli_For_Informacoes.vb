@@ -32,8 +32,18 @@ Public Class Classe_Cli_For_Informacoes
         Limpar_Movimentos()
         Zerar_Valores_Quadros_Pagar()
         Zerar_Valores_Quadros_Receber()
-        Return MyBase.Acha1(Valor, Somente_Ativos AndAlso Not Nao_Validar_Permissoes, True)
+        Dim Achou = MyBase.Acha1(Valor, Somente_Ativos AndAlso Not Nao_Validar_Permissoes, True)
+        Carrega_Dados_Funcionario_Cadastrou()
+        Envia_Propriedade_Alterada("Data_Hora_Cadastro")
+        Return Achou
     End Function
+
+    ''' <summary>When the row was registered, as the header shows it (read when the row is found).</summary>
+    Public ReadOnly Property Data_Hora_Cadastro As Date?
+        Get
+            Return Data_Cadastro
+        End Get
+    End Property
 
     Private ReadOnly Property Ordem_Cli_For As Integer
         Get
