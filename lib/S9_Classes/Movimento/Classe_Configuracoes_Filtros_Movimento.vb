@@ -86,6 +86,13 @@ Public Class Classe_Configuracoes_Filtros_Movimento
         Gravar_Lista_Sync()
     End Sub
 
+    ''' <summary>Empties the person, operation, seller, technician and branch chosen in the filter (a screen that reuses the controller starts without them).</summary>
+    Public Sub Limpar_Detalhes()
+        For Each D In Detalhes()
+            D.Value.Inicializar()
+        Next
+    End Sub
+
     ''' <summary>Brings every filter back to its default: no period, no code, every movement shown.</summary>
     Public Sub Limpar_Propriedades()
         Data_Inicial = Nothing

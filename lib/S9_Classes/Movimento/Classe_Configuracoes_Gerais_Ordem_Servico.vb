@@ -101,4 +101,84 @@ Public Class Classe_Configuracoes_Gerais_Ordem_Servico
             Gravar(value)
         End Set
     End Property
+    ''' <summary>Whether the order screens show detail 1 (shown unless turned off).</summary>
+    Public Property EXIBIR_DETALHE1 As Boolean
+        Get
+            Return Valor_Campo_Tipado("EXIBIR_DETALHE1", True)
+        End Get
+        Set(value As Boolean)
+            Valor_Campo("EXIBIR_DETALHE1") = value
+        End Set
+    End Property
+
+    ''' <summary>Whether the order screens show detail 2 (shown unless turned off).</summary>
+    Public Property EXIBIR_DETALHE2 As Boolean
+        Get
+            Return Valor_Campo_Tipado("EXIBIR_DETALHE2", True)
+        End Get
+        Set(value As Boolean)
+            Valor_Campo("EXIBIR_DETALHE2") = value
+        End Set
+    End Property
+
+    ''' <summary>Whether the order screens show detail 3 (shown unless turned off).</summary>
+    Public Property EXIBIR_DETALHE3 As Boolean
+        Get
+            Return Valor_Campo_Tipado("EXIBIR_DETALHE3", True)
+        End Get
+        Set(value As Boolean)
+            Valor_Campo("EXIBIR_DETALHE3") = value
+        End Set
+    End Property
+
+    ''' <summary>Whether the order screens show detail 4 (shown unless turned off).</summary>
+    Public Property EXIBIR_DETALHE4 As Boolean
+        Get
+            Return Valor_Campo_Tipado("EXIBIR_DETALHE4", True)
+        End Get
+        Set(value As Boolean)
+            Valor_Campo("EXIBIR_DETALHE4") = value
+        End Set
+    End Property
+
+    ''' <summary>Whether the order screens show detail 5 (shown unless turned off).</summary>
+    Public Property EXIBIR_DETALHE5 As Boolean
+        Get
+            Return Valor_Campo_Tipado("EXIBIR_DETALHE5", True)
+        End Get
+        Set(value As Boolean)
+            Valor_Campo("EXIBIR_DETALHE5") = value
+        End Set
+    End Property
+
+    ''' <summary>Whether the order screens show detail 6 (shown unless turned off).</summary>
+    Public Property EXIBIR_DETALHE6 As Boolean
+        Get
+            Return Valor_Campo_Tipado("EXIBIR_DETALHE6", True)
+        End Get
+        Set(value As Boolean)
+            Valor_Campo("EXIBIR_DETALHE6") = value
+        End Set
+    End Property
+
+    ''' <summary>Whether the order screens show detail 7 (shown unless turned off).</summary>
+    Public Property EXIBIR_DETALHE7 As Boolean
+        Get
+            Return Valor_Campo_Tipado("EXIBIR_DETALHE7", True)
+        End Get
+        Set(value As Boolean)
+            Valor_Campo("EXIBIR_DETALHE7") = value
+        End Set
+    End Property
+
+    ''' <summary>Whether the order screens show detail 8 (shown unless turned off).</summary>
+    Public Property EXIBIR_DETALHE8 As Boolean
+        Get
+            Return Valor_Campo_Tipado("EXIBIR_DETALHE8", True)
+        End Get
+        Set(value As Boolean)
+            Valor_Campo("EXIBIR_DETALHE8") = value
+        End Set
+    End Property
+
 End Class

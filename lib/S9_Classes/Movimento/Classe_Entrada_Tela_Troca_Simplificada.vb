@@ -8,4 +8,8 @@ Public Class Classe_Entrada_Tela_Troca_Simplificada
     ''' <summary>The return was confirmed with the sale (it is not offered again as a pending one).</summary>
     Public Property Confirmado As Boolean
 
+    Public Overrides Function Entrada_Geraada_Atraves_Troca_Simplificada() As Boolean
+        Return True
+    End Function
+
 End Class

@@ -398,6 +398,9 @@ Public MustInherit Class Classe_Movimento
     ''' <summary>While set, Calcula_Campos_Totalizadores leaves the totals as they are (the screen sets several values first).</summary>
     Public Property FLAG_Nao_Calcular_Campos_Totalizadores As Boolean
 
+    ''' <summary>Set by the entry screen while it fills the movement from an NF-e file; the screens then take the file's values.</summary>
+    Public Property Importando_XML As Boolean
+
     ''' <summary>Totals the items into the movement (Totalizador Nothing) or into the row given.</summary>
     Public Sub Calcula_Campos_Totalizadores(Totalizador As Movimento)
         If FLAG_Nao_Calcular_Campos_Totalizadores Then Exit Sub

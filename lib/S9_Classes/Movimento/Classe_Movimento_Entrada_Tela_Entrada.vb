@@ -47,4 +47,9 @@ Public Class Classe_Movimento_Entrada_Tela_Entrada
         End Get
     End Property
 
+    ''' <summary>Whether the entry is the return of a simple exchange (made by Classe_Entrada_Tela_Troca_Simplificada).</summary>
+    Public Overridable Function Entrada_Geraada_Atraves_Troca_Simplificada() As Boolean
+        Return False
+    End Function
+
 End Class

@@ -96,6 +96,15 @@ Public Class Classe_Saida_Tela_Ordem_Servico
         End If
     End Sub
 
+    ''' <summary>Removes the products or services given from the order (those already written are marked and go with the next Gravar_Linha) and totals it again.</summary>
+    Public Sub Remover_Produtos_Servicos_OS(Itens As IEnumerable(Of Movimento_Item))
+        For Each Item In Itens.ToList()
+            Controlador_Itens.Marca_Linha_Excluida(Item)
+        Next
+        Calcula_Campos_Totalizadores(Nothing)
+        Movimento_Alterado = True
+    End Sub
+
     Public Sub New()
         MyBase.New(Telas_Movimento.Saida_Servico, New Classe_Movimento_Item_Saida_Tela_Ordem_Servico)
     End Sub
