@@ -1,0 +1,150 @@
+Imports System.Collections.ObjectModel
+Imports S9_Ambiente
+Imports S9_Ambiente.Enumerador.Financeiro
+Imports S9_Classe_Dados
+Imports S9_Excecao.Excecoes.Validacao
+Imports S9_Utilitarios_Dados
+
+''' <summary>
+''' The vouchers (advances) given to employees (View_Funcionarios_Vales): those of an employee (Detalhe_Funcionario),
+''' open or settled, a new one checked before it is paid (it is paid to the employee as a supplier, so he must be
+''' one), and the settlement of the vouchers chosen (Lista_Selecionados) with how they were settled. The settings of
+''' the screen (the default level 3 account ...) are Controlador_Configuracao.
+''' </summary>
+Public Class Classe_Financeiro_Vale_Funcionario
+    Inherits S9Classe_Dados(Of View_Funcionarios_Vales)
+
+    ''' <summary>Raised when another employee is chosen.</summary>
+    Public Event Alterou_Funcionario()
+
+    Private _Lista_Selecionados As New ObservableCollection(Of View_Funcionarios_Vales)
+    Private _Descricao_Baixa As String
+    Private _Codigo_Funcionario_Pesquisa As Integer
+    Private _Baixados_Pesquisa As Boolean?
+
+    Public ReadOnly Property Detalhe_Funcionario As New Detalhes_Sub_Tabela(Of Funcionarios, View_Funcionarios_Vales)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Apelido", "Ordem")
+    Public ReadOnly Property Controlador_Configuracao As New Classe_Financeiro_Contas_Configuracoes_v2(Pagar_Receber.Pagar, Tela_De_Origem.Lancamento_Baixa_Vales_Funcionario)
+
+    Public Sub New()
+        MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+        AddHandler Detalhe_Funcionario.Valor_SalvarChanged, Sub() RaiseEvent Alterou_Funcionario()
+    End Sub
+
+    ''' <summary>The vouchers chosen in the list (to settle).</summary>
+    Public Property Lista_Selecionados As ObservableCollection(Of View_Funcionarios_Vales)
+        Get
+            Return _Lista_Selecionados
+        End Get
+        Set(value As ObservableCollection(Of View_Funcionarios_Vales))
+            SetProperty(_Lista_Selecionados, If(value, New ObservableCollection(Of View_Funcionarios_Vales)))
+        End Set
+    End Property
+
+    ''' <summary>How the vouchers chosen are settled.</summary>
+    Public Property Descricao_Baixa As String
+        Get
+            Return _Descricao_Baixa
+        End Get
+        Set(value As String)
+            SetProperty(_Descricao_Baixa, value)
+        End Set
+    End Property
+
+    Private ReadOnly Property Ordem_Funcionario As Integer
+        Get
+            Return If(Detalhe_Funcionario.Valor_Salvar Is Nothing OrElse Not IsNumeric(Detalhe_Funcionario.Valor_Salvar), 0, CInt(Detalhe_Funcionario.Valor_Salvar))
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Raises Campo_Obrigatorio_Branco (field Funcionário) when no employee is chosen or when he is not registered as
+    ''' a supplier, to whom the voucher is paid.
+    ''' </summary>
+    Public Sub Validar_Fornecedor_Funcionario()
+        Dim Ordem = Ordem_Funcionario
+        If Ordem = 0 Then Throw New Campo_Obrigatorio_Branco("Funcionário", "Escolha o funcionário.")
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            If Contexto.Set(Of Funcionarios)().Where(Function(F) F.Ordem = Ordem).Select(Function(F) F.Ordem_Cli_For).FirstOrDefault() = 0 Then
+                Throw New Campo_Obrigatorio_Branco("Funcionário", "O funcionário não está cadastrado como fornecedor; cadastre-o para lançar vales.")
+            End If
+        End Using
+    End Sub
+
+    ''' <summary>Starts a voucher of the employee chosen, given and due today.</summary>
+    Public Sub Nova_Linha_Vale()
+        Nova_Linha()
+        Linha.Ordem_Funcionario = Ordem_Funcionario
+        Linha.Data_Lancamento = Date.Today
+        Linha.Data_Vencimento = Date.Today
+    End Sub
+
+    ''' <summary>Raises Campo_Obrigatorio_Branco for what the voucher lacks: Valor, Vencimento, Descrição.</summary>
+    Public Sub Validar_Linha()
+        If Linha Is Nothing OrElse Linha.Valor <= 0 Then Throw New Campo_Obrigatorio_Branco("Valor")
+        If Not Linha.Data_Vencimento.HasValue Then Throw New Campo_Obrigatorio_Branco("Vencimento")
+        If String.IsNullOrWhiteSpace(Linha.Descricao) Then Throw New Campo_Obrigatorio_Branco("Descrição")
+    End Sub
+
+    ''' <summary>
+    ''' Searches the vouchers of the employee whose code is Codigo_Funcionario (all employees with 0), settled or open
+    ''' (both when Baixados is not given), by due date.
+    ''' </summary>
+    Public Overloads Sub Pesquisar(Optional Ordem_Filial As Integer = 0, Optional Codigo_Funcionario As Integer = 0, Optional Baixados As Boolean? = Nothing)
+        _Codigo_Funcionario_Pesquisa = Codigo_Funcionario
+        _Baixados_Pesquisa = Baixados
+        MyBase.Pesquisar()
+    End Sub
+
+    Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
+        Dim Consulta As IQueryable(Of View_Funcionarios_Vales) = Contexto_Pesquisa.Set(Of View_Funcionarios_Vales)()
+        If _Codigo_Funcionario_Pesquisa <> 0 Then
+            Dim Codigo = _Codigo_Funcionario_Pesquisa.ToString()
+            Dim Ordens = Contexto_Pesquisa.Set(Of Funcionarios)().Where(Function(F) F.Codigo = Codigo).Select(Function(F) F.Ordem)
+            Consulta = Consulta.Where(Function(V) Ordens.Contains(V.Ordem_Funcionario))
+        End If
+        If _Baixados_Pesquisa.HasValue Then
+            Dim Baixados = _Baixados_Pesquisa.Value
+            Consulta = Consulta.Where(Function(V) V.Baixado = Baixados)
+        End If
+        Return Consulta.OrderBy(Function(V) V.Data_Vencimento).ThenBy(Function(V) V.Ordem)
+    End Function
+
+    ''' <summary>Raises Campo_Incorreto when no voucher is chosen or one of them is already settled (field Baixado).</summary>
+    Public Sub Pode_Dar_Baixa()
+        If Lista_Selecionados.Count = 0 Then Throw New Campo_Incorreto("Vales", "Escolha os vales a baixar.")
+        If Lista_Selecionados.Any(Function(V) V.Baixado) Then Throw New Campo_Incorreto("Baixado", "Há vales já baixados entre os escolhidos.")
+    End Sub
+
+    ''' <summary>Raises Campo_Obrigatorio_Branco (field Descrição) without the description of the settlement.</summary>
+    Public Sub Validar_Baixa()
+        If String.IsNullOrWhiteSpace(Descricao_Baixa) Then Throw New Campo_Obrigatorio_Branco("Descrição", "Informe a descrição da baixa.")
+    End Sub
+
+    ''' <summary>Settles the vouchers chosen today with the description typed (Pode_Dar_Baixa and Validar_Baixa first).</summary>
+    Public Sub Efetuar_Baixa()
+        Pode_Dar_Baixa()
+        Validar_Baixa()
+        Dim Ordens = Lista_Selecionados.Select(Function(V) V.Ordem).ToList()
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            For Each Vale In Contexto.Set(Of View_Funcionarios_Vales)().Where(Function(V) Ordens.Contains(V.Ordem)).ToList()
+                Vale.Baixado = True
+                Vale.Data_Baixa = Date.Today
+                Vale.Descricao_Baixa = Descricao_Baixa
+            Next
+            Contexto.SaveChanges()
+        End Using
+        For Each Vale In Lista_Selecionados
+            Vale.Baixado = True
+            Vale.Data_Baixa = Date.Today
+            Vale.Descricao_Baixa = Descricao_Baixa
+        Next
+    End Sub
+
+    ''' <summary>Empties what was typed: the voucher, the choice and the settlement's description.</summary>
+    Public Sub Limpar_Campos()
+        Linha = Nothing
+        Lista_Selecionados = New ObservableCollection(Of View_Funcionarios_Vales)
+        Descricao_Baixa = ""
+    End Sub
+
+End Class
