@@ -92,10 +92,10 @@ Public Class Tela_Busca_ProdServ_Avancada
                     Habilitar_Selecao As Boolean,
                     Nome_Estilo_Borda_Externa As String,
                     Nome_Estilo_Expander_Busca As String,
-                    Tela As String,
-                    Habilita_Opcoes_Filtros As Boolean,
-                    UC_Filtro_Simples As UserControl,
-                    Desconsiderar_Filtros_Gravados As Boolean,
+                    Optional Tela As String = "",
+                    Optional Habilita_Opcoes_Filtros As Boolean = True,
+                    Optional UC_Filtro_Simples As UserControl = Nothing,
+                    Optional Desconsiderar_Filtros_Gravados As Boolean = False,
                     Optional Template_Buscas_Consulta1() As String = Nothing,
                     Optional Template_Buscas_Consulta2() As String = Nothing)
 

@@ -113,13 +113,13 @@ Public Class Tela_ProdServ_Configuracoes_Busca_Avancada
             ' Only the title rows count here: PRECO1 to PRECO5 and the featured price. Checked
             ' before Salvar_Configuracoes so the entries' Modified state is still the one
             ' inspected.
-            If (From Entidade As Data.Entity.Infrastructure.DbEntityEntry In Controlador_Configuracoes.Contexto_Lista.ChangeTracker.Entries
+            If (From Entidade As System.Data.Entity.Infrastructure.DbEntityEntry In Controlador_Configuracoes.Contexto_Lista.ChangeTracker.Entries
                Where {"PRECO1_TITULO",
                       "PRECO2_TITULO",
                       "PRECO3_TITULO",
                       "PRECO4_TITULO",
                       "PRECO5_TITULO",
-                      "PRECO_DESTAQUE_TITULO"}.Contains(CType(Entidade.Entity, S9_Classe_Dados.Configuracoes).Funcao) And Entidade.State = Data.Entity.EntityState.Modified).Count > 0 Then
+                      "PRECO_DESTAQUE_TITULO"}.Contains(CType(Entidade.Entity, S9_Classe_Dados.Configuracoes).Funcao) And Entidade.State = System.Data.Entity.EntityState.Modified).Count > 0 Then
                 Tabelas_Preco_Alterada = True
             End If
 

@@ -60,7 +60,7 @@ Partial Public Class UC_ProdServ_Busca_Avancada_Opcoes
 
     Private Sub Imprimir_Lista_Click(sender As Object, e As RoutedEventArgs) Handles Imprimir_Lista.Click
         ' The waiting indicator is hidden by the completion or error handlers bound in Loaded.
-        Modulo_Animacoes.Exibir_Tela(Espera_Circular, Tela_Pai.Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Sub() Exportar_Lista(), Nothing, True, Nothing)
+        Modulo_Animacoes.Exibir_Tela(Espera_Circular, Tela_Pai.Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Sub() Tela_Pai.Controlador.Exportar_Lista(), Nothing, True, Nothing)
     End Sub
 
 #End Region

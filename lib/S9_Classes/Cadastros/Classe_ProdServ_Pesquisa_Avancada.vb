@@ -100,6 +100,13 @@ Public Class Classe_ProdServ_Pesquisa_Avancada
         MyBase.Pesquisar()
     End Sub
 
+    ''' <summary>Searches the item of that exact code only (e.g. a listed item's own search for its stock).</summary>
+    Public Sub Pesquisar_Codigo(Codigo As String)
+        _Texto = If(Codigo, "").Trim()
+        _Busca_Codigo = _Texto <> ""
+        MyBase.Pesquisar()
+    End Sub
+
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
         Dim Consulta = Filtrar(Contexto_Pesquisa)
         If _Busca_Codigo Then
