@@ -56,4 +56,15 @@ Public Class Configuracoes_Email
         End Set
     End Property
 
+    Private _Imagem_Banco As String
+    ''' <summary>The picture the e-mails sent with these settings carry (a JPEG in Base64; "" when none).</summary>
+    Public Property Imagem_Banco As String
+        Get
+            Return _Imagem_Banco
+        End Get
+        Set(value As String)
+            SetProperty(_Imagem_Banco, value)
+        End Set
+    End Property
+
 End Class
