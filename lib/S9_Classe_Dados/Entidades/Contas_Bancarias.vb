@@ -293,4 +293,47 @@ Public Class Contas_Bancarias
         End Set
     End Property
 
+    ''' <summary>CNAB returns: no fee is charged for a rejected slip.</summary>
+    Private _Cnab_Nao_Gera_Taxa As Boolean
+    Public Property Cnab_Nao_Gera_Taxa As Boolean
+        Get
+            Return _Cnab_Nao_Gera_Taxa
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Cnab_Nao_Gera_Taxa, value)
+        End Set
+    End Property
+
+    ''' <summary>CNAB returns: a fixed fee (Cnab_Taxa_Valor) is charged for a rejected slip.</summary>
+    Private _Cnab_E_Cobrado As Boolean
+    Public Property Cnab_E_Cobrado As Boolean
+        Get
+            Return _Cnab_E_Cobrado
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Cnab_E_Cobrado, value)
+        End Set
+    End Property
+
+    Private _Cnab_Taxa_Valor As Decimal
+    Public Property Cnab_Taxa_Valor As Decimal
+        Get
+            Return _Cnab_Taxa_Valor
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Cnab_Taxa_Valor, value)
+        End Set
+    End Property
+
+    ''' <summary>CNAB returns: the fee of a rejected slip as a percentage of its value.</summary>
+    Private _Cnab_Taxa_Percentual As Decimal
+    Public Property Cnab_Taxa_Percentual As Decimal
+        Get
+            Return _Cnab_Taxa_Percentual
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Cnab_Taxa_Percentual, value)
+        End Set
+    End Property
+
 End Class

@@ -48,6 +48,25 @@ Public Class Classe_Contas_Bancarias
         End Set
     End Property
 
+    ''' <summary>
+    ''' Puts the next code into the account being edited: the first free one of the code range of the register's
+    ''' settings (Classe_Contas_Bancarias_Configuracoes) when it has one, otherwise the greatest plus one.
+    ''' </summary>
+    Public Overloads Function Proximo_Codigo() As Long
+        Dim Configuracao As New Classe_Contas_Bancarias_Configuracoes
+        If Configuracao.Faixa_Fim <= 0 Then Return Proximo_Codigo(0)
+        Dim Usados As New List(Of Long)
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            For Each Codigo In Contexto.Set(Of Contas_Bancarias)().Select(Function(C) C.Codigo).ToList()
+                If IsNumeric(Codigo) Then Usados.Add(CLng(Codigo))
+            Next
+        End Using
+        Dim Livre = Classe_Contas_Bancarias_Configuracoes.Primeiro_Livre(Configuracao.Faixa_Inicio, Configuracao.Faixa_Fim, Usados)
+        If Livre = 0 Then Throw New InvalidOperationException("Não há mais códigos livres na faixa de " & Configuracao.Faixa_Inicio & " a " & Configuracao.Faixa_Fim & ".")
+        If Linha IsNot Nothing Then Linha.Codigo = Livre.ToString()
+        Return Livre
+    End Function
+
     ''' <summary>The name of another account with the code Codigo, or "" when no other account has it.</summary>
     Public Shadows Function Busca_Codigo_Repetido(Codigo As Object) As String
         Return Nome_Codigo_Repetido(Codigo)
