@@ -643,6 +643,9 @@ Public Class Classe_ProdServ
         _Controlador_Grade = New Classe_ProdServ_Grade(If(Linha Is Nothing, 0, Linha.Ordem), True)
     End Sub
 
+    ''' <summary>The initial stock of the current product (the initial stock screen sets it when it opens).</summary>
+    Public Property Controlador_Estoque_Inicial As Classe_ProdServ_Estoque_Inicial
+
     ''' <summary>The last movements of the current product (the last movements screen sets it for the product shown).</summary>
     Public Property Controlador_Ultimas_Movimentacoes As Classe_ProdServ_Ultimas_Movimentacoes
 
