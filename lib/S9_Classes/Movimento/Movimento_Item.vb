@@ -294,6 +294,24 @@ Public Class Movimento_Item
         End Get
     End Property
 
+    Private _Controlador_Prod_Serv_DI As Classe_Movimento_Prod_Serv_DI
+
+    ''' <summary>The import declarations of the item; Nothing until Inicializa_DI reads them.</summary>
+    Public ReadOnly Property Controlador_Prod_Serv_DI As Classe_Movimento_Prod_Serv_DI
+        Get
+            Return _Controlador_Prod_Serv_DI
+        End Get
+    End Property
+
+    ''' <summary>Reads the item's import declarations (once) and starts a new one.</summary>
+    Public Sub Inicializa_DI()
+        If _Controlador_Prod_Serv_DI IsNot Nothing Then Exit Sub
+        _Controlador_Prod_Serv_DI = New Classe_Movimento_Prod_Serv_DI(Me)
+        _Controlador_Prod_Serv_DI.Pesquisar_Item()
+        _Controlador_Prod_Serv_DI.Nova_Linha()
+        Envia_Propriedade_Alterada("Controlador_Prod_Serv_DI")
+    End Sub
+
     ''' <summary>The export data of the item, set by the export information panel on first use.</summary>
     Public Property Controlador_Prod_Serv_Exportacao As Classe_Movimento_Prod_Serv_Exportacao
         Get
