@@ -40,6 +40,14 @@ Public Class Mensagens_Testes
         Sem_Assunto.NView_Mensagens_Funcionarios.Add(New View_Mensagens_Funcionarios With {.Ordem_Funcionario = 9})
         Erro = Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco)(Sub() Controlador.Enviar_Mensagem(Sem_Assunto))
         Assert.Equal("Assunto", Erro.Nome_Campo)
+
+        ' The writing screen sends its row through Gravar_Linha, which also wants the text.
+        Dim Sem_Texto = Controlador.Prepara_Nova_Mensagem()
+        Sem_Texto.Assunto = "Oi"
+        Sem_Texto.NView_Mensagens_Funcionarios.Add(New View_Mensagens_Funcionarios With {.Ordem_Funcionario = 9})
+        Controlador.Linha = Sem_Texto
+        Erro = Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco)(Sub() Controlador.Gravar_Linha())
+        Assert.Equal("Mensagem", Erro.Nome_Campo)
     End Sub
 
     <Fact>

@@ -386,6 +386,25 @@ Public Class Classe_Mensagens
         Gravar_Recentes(Destinatarios)
     End Sub
 
+    ''' <summary>A new message of the user is the row written (Linha).</summary>
+    Public Overrides Sub Nova_Linha()
+        MyBase.Nova_Linha()
+        Linha.Ordem_Funcionario = Ordem_Usuario_Atual()
+        Linha.Assunto = ""
+        Linha.Texto_RTF = ""
+        Linha.NView_Mensagens_Funcionarios = New ObservableCollection(Of View_Mensagens_Funcionarios)
+    End Sub
+
+    ''' <summary>The message written (Linha) is sent; its text is required as well as its recipients and subject.</summary>
+    Public Overrides Sub Gravar_Linha()
+        If Linha Is Nothing Then Throw New InvalidOperationException("Não há mensagem para enviar.")
+        If Destinatarios_Da(Linha).Count > 0 AndAlso Not String.IsNullOrWhiteSpace(Linha.Assunto) AndAlso
+           String.IsNullOrWhiteSpace(If(Linha.Texto, "")) AndAlso String.IsNullOrWhiteSpace(If(Linha.Texto_RTF, "")) Then
+            Throw New Campo_Obrigatorio_Branco("Mensagem", "Escreva a mensagem.")
+        End If
+        Enviar_Mensagem(Linha)
+    End Sub
+
     ''' <summary>Keeps the message being written in the user's drafts (recipients are kept with it, without copies).</summary>
     Public Function Gravar_Rascunho(Mensagem As View_Mensagens) As Task
         Dim Copias As New List(Of View_Mensagens_Funcionarios) From {
