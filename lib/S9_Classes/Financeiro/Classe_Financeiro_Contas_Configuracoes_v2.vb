@@ -463,6 +463,137 @@ Public Class Classe_Financeiro_Contas_Configuracoes_v2
 
 #End Region
 
+#Region "Manutenção"
+    ''' <summary>The level 3 account the maintenance posts by default (Detalhe_Plano_Contas3_RecDesp).</summary>
+    Public ReadOnly Property ORDEM_PLANO_CONTAS3_PADRAO_RECDESP As Integer
+        Get
+            Return CInt(Val(If(Detalhe_Plano_Contas3_RecDesp.Valor_Salvar, 0)))
+        End Get
+    End Property
+
+    ''' <summary>The level 3 account of cheques (Detalhe_Plano_Contas3_Recebimento_Cheque).</summary>
+    Public ReadOnly Property ORDEM_PLANO_CONTAS3_PADRAO_CHEQUE As Integer
+        Get
+            Return CInt(Val(If(Detalhe_Plano_Contas3_Recebimento_Cheque.Valor_Salvar, 0)))
+        End Get
+    End Property
+
+    ''' <summary>The level 3 account of installments (Detalhe_Plano_Contas3_Recebimento_Parcelamento).</summary>
+    Public ReadOnly Property ORDEM_PLANO_CONTAS3_PADRAO_PARCELAMENTO As Integer
+        Get
+            Return CInt(Val(If(Detalhe_Plano_Contas3_Recebimento_Parcelamento.Valor_Salvar, 0)))
+        End Get
+    End Property
+
+    ''' <summary>The level 3 account of debits (Detalhe_Plano_Contas3_Debito).</summary>
+    Public ReadOnly Property ORDEM_PLANO_CONTAS3_PADRAO_DEBITO As Integer
+        Get
+            Return CInt(Val(If(Detalhe_Plano_Contas3_Debito.Valor_Salvar, 0)))
+        End Get
+    End Property
+
+    ''' <summary>The fee charged per cheque put in custody.</summary>
+    Public Property TAXA_FOLHA_CHEQUE_CUSTODIA As Decimal
+        Get
+            Return CDec(Valor("TAXA_FOLHA_CHEQUE_CUSTODIA", 0D))
+        End Get
+        Set(value As Decimal)
+            Definir("TAXA_FOLHA_CHEQUE_CUSTODIA", value)
+        End Set
+    End Property
+
+    ''' <summary>The largest custody rate (per cent) allowed.</summary>
+    Public Property MAXIMO_TAXA_CUSTODIA As Decimal
+        Get
+            Return CDec(Valor("MAXIMO_TAXA_CUSTODIA", 0D))
+        End Get
+        Set(value As Decimal)
+            Definir("MAXIMO_TAXA_CUSTODIA", value)
+        End Set
+    End Property
+
+    ''' <summary>The largest discount rate (per cent) of a cheque.</summary>
+    Public Property PORCENTAGEM_MAXIMA_DESCONTO_CHEQUE As Decimal
+        Get
+            Return CDec(Valor("PORCENTAGEM_MAXIMA_DESCONTO_CHEQUE", 0D))
+        End Get
+        Set(value As Decimal)
+            Definir("PORCENTAGEM_MAXIMA_DESCONTO_CHEQUE", value)
+        End Set
+    End Property
+
+    ''' <summary>The cheques a return is paid with may have their interval changed.</summary>
+    Public Property CHEQUES_PERMITE_ALTERAR_INTERVALO_PADRAO As Boolean
+        Get
+            Return CBool(Valor("CHEQUES_PERMITE_ALTERAR_INTERVALO_PADRAO", True))
+        End Get
+        Set(value As Boolean)
+            Definir("CHEQUES_PERMITE_ALTERAR_INTERVALO_PADRAO", value)
+        End Set
+    End Property
+
+    ''' <summary>The most cheques a return is paid with.</summary>
+    Public Property CHEQUES_QUANTIDADE_MAXIMA_CHEQUES As Integer
+        Get
+            Return CInt(Valor("CHEQUES_QUANTIDADE_MAXIMA_CHEQUES", 12))
+        End Get
+        Set(value As Integer)
+            Definir("CHEQUES_QUANTIDADE_MAXIMA_CHEQUES", value)
+        End Set
+    End Property
+
+    ''' <summary>The most days ahead those cheques may be dated (0: no limit).</summary>
+    Public Property CHEQUES_QUANTIDADE_MAXIMA_DIAS As Integer
+        Get
+            Return CInt(Valor("CHEQUES_QUANTIDADE_MAXIMA_DIAS", 0))
+        End Get
+        Set(value As Integer)
+            Definir("CHEQUES_QUANTIDADE_MAXIMA_DIAS", value)
+        End Set
+    End Property
+
+    ''' <summary>The code of the unit of the interval between those cheques.</summary>
+    Public Property CHEQUES_TIPO_INTERVALO_PADRAO As String
+        Get
+            Return CStr(Valor("CHEQUES_TIPO_INTERVALO_PADRAO", CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Unidade_Medida_Intervalo.Dias))))
+        End Get
+        Set(value As String)
+            Definir("CHEQUES_TIPO_INTERVALO_PADRAO", value)
+        End Set
+    End Property
+
+    ''' <summary>The interval between those cheques.</summary>
+    Public Property CHEQUES_PRAZO_PADRAO As Integer
+        Get
+            Return CInt(Valor("CHEQUES_PRAZO_PADRAO", 30))
+        End Get
+        Set(value As Integer)
+            Definir("CHEQUES_PRAZO_PADRAO", value)
+        End Set
+    End Property
+
+    ''' <summary>The account book maintenance includes the balance still to fall due.</summary>
+    Public Property INCLUIR_SALDO_FUTURO As Boolean
+        Get
+            Return CBool(Valor("INCLUIR_SALDO_FUTURO", False))
+        End Get
+        Set(value As Boolean)
+            Definir("INCLUIR_SALDO_FUTURO", value)
+        End Set
+    End Property
+
+    ''' <summary>The account book maintenance may show and change the balance of the accounts.</summary>
+    Public Property PERMITE_ALTERAR_INFORMACOES As Boolean
+        Get
+            Return CBool(Valor("PERMITE_ALTERAR_INFORMACOES", True))
+        End Get
+        Set(value As Boolean)
+            Definir("PERMITE_ALTERAR_INFORMACOES", value)
+        End Set
+    End Property
+
+#End Region
+
 #Region "Gravação"
     Private Function Dados() As Classe_Configuracoes_Filtros
         Dim Filial As Integer = If(Ambiente.Filial_Atual.Instancia Is Nothing, 0, CInt(Ambiente.Filial_Atual.Instancia.Ordem))

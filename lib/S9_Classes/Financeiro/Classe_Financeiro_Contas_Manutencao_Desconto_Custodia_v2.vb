@@ -21,6 +21,16 @@ Public Class Classe_Financeiro_Contas_Manutencao_Desconto_Custodia_v2
         MyBase.New(Tipo_RecPag, Tela_Origem)
     End Sub
 
+    Private _Configuracoes_Manutencao_Desconto_Custodia As Classe_Financeiro_Contas_Configuracoes_v2
+
+    ''' <summary>The settings of the discount and custody of cheques (the largest discount rate, the account of the charges), read on first use.</summary>
+    Public ReadOnly Property Configuracoes_Manutencao_Desconto_Custodia As Classe_Financeiro_Contas_Configuracoes_v2
+        Get
+            If _Configuracoes_Manutencao_Desconto_Custodia Is Nothing Then _Configuracoes_Manutencao_Desconto_Custodia = Ler_Configuracoes(Pagar_Receber.Pagar, Tela_De_Origem.Custodia)
+            Return _Configuracoes_Manutencao_Desconto_Custodia
+        End Get
+    End Property
+
     Protected Shared Function Ordem(Detalhe As Detalhes_Sub_Tabela) As Integer
         Return If(Detalhe.Valor_Salvar Is Nothing OrElse Not IsNumeric(Detalhe.Valor_Salvar), 0, CInt(Detalhe.Valor_Salvar))
     End Function

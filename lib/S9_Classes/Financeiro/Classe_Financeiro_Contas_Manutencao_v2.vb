@@ -13,6 +13,23 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
         MyBase.New(Tipo_RecPag, Tela_Origem)
     End Sub
 
+    Private _Configuracoes_Manutencao As Classe_Financeiro_Contas_Configuracoes_v2
+
+    ''' <summary>The stored settings of the maintenance screen (its default accounts, fees and limits), read on first use.</summary>
+    Public ReadOnly Property Configuracoes_Manutencao As Classe_Financeiro_Contas_Configuracoes_v2
+        Get
+            If _Configuracoes_Manutencao Is Nothing Then _Configuracoes_Manutencao = Ler_Configuracoes(Tipo_RecPag, Tela_Origem)
+            Return _Configuracoes_Manutencao
+        End Get
+    End Property
+
+    ''' <summary>The settings of a screen (stored ones read when there is a database).</summary>
+    Protected Shared Function Ler_Configuracoes(Tipo_RecPag As Pagar_Receber, Tela_Origem As Tela_De_Origem) As Classe_Financeiro_Contas_Configuracoes_v2
+        Dim Configuracoes As New Classe_Financeiro_Contas_Configuracoes_v2(Tipo_RecPag, Tela_Origem)
+        If Not String.IsNullOrWhiteSpace(S9_Ambiente.Ambiente.Banco_Dados.Conexao_Shop9) Then Configuracoes.Carregar_Configuracoes_Anteriores()
+        Return Configuracoes
+    End Function
+
     ''' <summary>The simulation of discounting the titles chosen at a bank.</summary>
     Public ReadOnly Property Simulador As New Classe_Financeiro_Simulador_Desconto
     ''' <summary>The date the accounts are settled (or discounted) on.</summary>
