@@ -94,6 +94,11 @@ Partial Public Class Tela_ProdServ
         Menu_Opcoes_Clientes.Focus()
     End Sub
 
+    ''' <summary>The documents screen opened from the options menu closed: the focus comes back to that menu.</summary>
+    Private Sub Tela_Documentos_Fechou_Tela()
+        FocusClientOptionsMenu()
+    End Sub
+
     Private Sub FocusFirstFieldOnOpen()
         Focar_Primeiro_Campo()
     End Sub

@@ -491,6 +491,86 @@ Public Class Prod_Serv
         End Set
     End Property
 
+    Private _Cod_Fornec1 As String
+    Public Property Cod_Fornec1 As String
+        Get
+            Return _Cod_Fornec1
+        End Get
+        Set(value As String)
+            SetProperty(_Cod_Fornec1, value)
+        End Set
+    End Property
+
+    Private _Cod_Fornec2 As String
+    Public Property Cod_Fornec2 As String
+        Get
+            Return _Cod_Fornec2
+        End Get
+        Set(value As String)
+            SetProperty(_Cod_Fornec2, value)
+        End Set
+    End Property
+
+    Private _Cod_Fornec3 As String
+    Public Property Cod_Fornec3 As String
+        Get
+            Return _Cod_Fornec3
+        End Get
+        Set(value As String)
+            SetProperty(_Cod_Fornec3, value)
+        End Set
+    End Property
+
+    Private _Cod_Fornec4 As String
+    Public Property Cod_Fornec4 As String
+        Get
+            Return _Cod_Fornec4
+        End Get
+        Set(value As String)
+            SetProperty(_Cod_Fornec4, value)
+        End Set
+    End Property
+
+    Private _Cod_Fornec5 As String
+    Public Property Cod_Fornec5 As String
+        Get
+            Return _Cod_Fornec5
+        End Get
+        Set(value As String)
+            SetProperty(_Cod_Fornec5, value)
+        End Set
+    End Property
+
+    Private _Cod_Fornec6 As String
+    Public Property Cod_Fornec6 As String
+        Get
+            Return _Cod_Fornec6
+        End Get
+        Set(value As String)
+            SetProperty(_Cod_Fornec6, value)
+        End Set
+    End Property
+
+    Private _Data_Cadastro As Date?
+    Public Property Data_Cadastro As Date?
+        Get
+            Return _Data_Cadastro
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data_Cadastro, value)
+        End Set
+    End Property
+
+    Private _Ordem_Funcionario_Cadastro As Integer
+    Public Property Ordem_Funcionario_Cadastro As Integer
+        Get
+            Return _Ordem_Funcionario_Cadastro
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Funcionario_Cadastro, value)
+        End Set
+    End Property
+
     ''' <summary>A new row with this one's fields (not its key), e.g. to register a copy of the product under another code.</summary>
     Public Function Copiar_Entidade() As Prod_Serv
         Dim Copia As New Prod_Serv

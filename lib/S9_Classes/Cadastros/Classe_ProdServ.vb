@@ -146,6 +146,41 @@ Public Class Classe_ProdServ
         Return If(Outro Is Nothing, "", Outro.Codigo)
     End Function
 
+    ''' <summary>
+    ''' The code and name of another item that has the code among its six supplier codes (Cod_Fornec1 to 6), "" when
+    ''' none (or the code is blank).
+    ''' </summary>
+    Public Function Busca_Codigo_Fornecedor_Repetido(Codigo As String) As String
+        Dim Texto = If(Codigo, "").Trim()
+        If Texto = "" Then Return ""
+        Dim Outro = Outro_Com(Function(P) P.Cod_Fornec1 = Texto OrElse P.Cod_Fornec2 = Texto OrElse P.Cod_Fornec3 = Texto OrElse
+                                          P.Cod_Fornec4 = Texto OrElse P.Cod_Fornec5 = Texto OrElse P.Cod_Fornec6 = Texto)
+        If Outro Is Nothing Then Return ""
+        Return Outro.Codigo & " - " & Outro.Nome
+    End Function
+
+    Private _Funcionario_Cadastrou As String = ""
+
+    ''' <summary>The name of the employee who registered the item (Carrega_Dados_Funcionario_Cadastrou).</summary>
+    Public ReadOnly Property Funcionario_Cadastrou As String
+        Get
+            Return _Funcionario_Cadastrou
+        End Get
+    End Property
+
+    ''' <summary>Reads the name of the employee who registered the current item, as the register's registration note shows it.</summary>
+    Public Sub Carrega_Dados_Funcionario_Cadastrou()
+        Dim Ordem = If(Linha Is Nothing, 0, Linha.Ordem_Funcionario_Cadastro)
+        If Ordem = 0 Then
+            _Funcionario_Cadastrou = ""
+        Else
+            Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+                _Funcionario_Cadastrou = If(Contexto.Set(Of Funcionarios)().Where(Function(F) F.Ordem = Ordem).Select(Function(F) F.Nome).FirstOrDefault(), "")
+            End Using
+        End If
+        Envia_Propriedade_Alterada("Funcionario_Cadastrou")
+    End Sub
+
     Private Function Outro_Com(Condicao As Linq.Expressions.Expression(Of Func(Of Prod_Serv, Boolean))) As Prod_Serv
         Dim Ordem_Atual = If(Linha Is Nothing, 0, Linha.Ordem)
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
@@ -570,9 +605,13 @@ Public Class Classe_ProdServ
         Return True
     End Function
 
-    ''' <summary>Writes the product with its code fields, its pictures, its similar products and the fractionings taken out of its tab.</summary>
+    ''' <summary>Writes the product (a new one with the day and the employee who registered it) with its code fields, its pictures, its similar products and the fractionings taken out of its tab.</summary>
     Public Overrides Sub Gravar_Linha()
         If Linha IsNot Nothing Then Detalhes_Para_Linha()
+        If Linha IsNot Nothing AndAlso Linha.Ordem = 0 Then
+            Linha.Data_Cadastro = Date.Now
+            If Ambiente.Usuario_Atual.Instancia IsNot Nothing Then Linha.Ordem_Funcionario_Cadastro = Ambiente.Usuario_Atual.Instancia.Ordem
+        End If
         MyBase.Gravar_Linha()
         _Tipo_Inicial = Linha.Tipo
         If _Controlador_Fracionamento IsNot Nothing AndAlso _Controlador_Fracionamento.Ordem_Prod_Serv = Linha.Ordem Then _Controlador_Fracionamento.Gravar_Lista()
