@@ -62,6 +62,11 @@ Partial Public Class UC_Movimentos_Pendentes_Sair
 
 
     End Sub
+    Private Sub Carregar_Lista()
+        Lista = New ObservableCollection(Of Movimentos_Pendentes_Grid)(
+            From M In S9_Classes.Verificador_Saidas_Em_Aberto.Saidas_Em_Aberto(S9_Ambiente.Ambiente.Filial_Atual.Instancia.Ordem)
+            Select New Movimentos_Pendentes_Grid With {.Sequencia = M.Sequencia, .Total = M.Preco_Final_Somado})
+    End Sub
     Private Sub B_Cancelar_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles B_Cancelar.Click
         RaiseEvent Cancelou_Sair()
         Fechar()
