@@ -122,6 +122,16 @@ Public Class Classe_A_Fazer
 
 #End Region
 
+    ''' <summary>Prints the to-do items given (the register prints the item shown, read by the to-do report's search).</summary>
+    Public Sub Abrir_Relatorio_A_Fazer(Itens As IList)
+        Dim Layout As New Modelo_Relatorio("A Fazer")
+        Layout.Coluna("Titulo", "Título").Coluna("Descricao", "Descrição").Coluna("Prioridade", "Prioridade", "N0").
+            Coluna("Terminar_Ate", "Terminar até", "dd/MM/yyyy").Coluna("Concluido", "Concluído")
+        Layout.Cabecalho.Add(New Campo_Relatorio() With {.Text = Ambiente.Sistema.Nome_Empresa})
+        Relatorio.Aplica_Imagem(Layout.Imagem, Layout.Imagem.Location, Layout.Imagem.Size)
+        Relatorio.Abrir(Itens, Layout)
+    End Sub
+
 #Region "Contagens"
 
     ''' <summary>How many items the user wrote.</summary>
