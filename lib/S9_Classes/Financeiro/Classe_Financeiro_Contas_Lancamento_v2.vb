@@ -197,6 +197,35 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
             End Function)
     End Function
 
+    ''' <summary>
+    ''' Reads the CMC-7 line typed (Codigo_Digitavel) into the cheque of the account being typed: its bank
+    ''' (Detalhe_Banco), number and key. False when it is not a valid line or its bank is not registered.
+    ''' </summary>
+    Public Function Ler_Codigo_Barras_Cheque() As Boolean
+        If Linha Is Nothing Then Return False
+        Dim Leitura As New Classe_Cheques
+        If Not Leitura.Ler_Codigo_Barras(Codigo_Digitavel) Then Return False
+        Dim Banco = Detalhe_Banco.Buscar("Codigo", Leitura.Banco)
+        If Banco Is Nothing Then Banco = Detalhe_Banco.Buscar("Codigo", CInt(Leitura.Banco).ToString())
+        If Banco Is Nothing Then Return False
+        Detalhe_Banco.Valor_Salvar = Banco.Ordem
+        Linha.Ordem_Banco = Banco.Ordem
+        Linha.Cheque_Numero = Leitura.Numero_Cheque
+        Linha.Cheque_Chave_Unica = Leitura.Chave_Unica
+        Return True
+    End Function
+
+    ''' <summary>The movement whose financial order made the account Parcela (Nothing when it came from none).</summary>
+    Public Function Localiza_Movimento(Parcela As IFinanceiro_Contas) As Movimento
+        If Parcela Is Nothing Then Return Nothing
+        Dim Ordem_Conta = Parcela.Ordem
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Pai = Contexto.Set(Of Financeiro_Contas)().Where(Function(C) C.Ordem = Ordem_Conta).Select(Function(C) C.Ordem_Pai).FirstOrDefault()
+            If Pai = 0 Then Return Nothing
+            Return Contexto.Set(Of Movimento)().AsNoTracking().Where(Function(M) M.Ordem_Financeiro = Pai).FirstOrDefault()
+        End Using
+    End Function
+
     ''' <summary>Takes the account chosen in the list into edition.</summary>
     Public Sub Edita_Item_Lista(Item As IFinanceiro_Contas)
         If Item Is Nothing Then Exit Sub
