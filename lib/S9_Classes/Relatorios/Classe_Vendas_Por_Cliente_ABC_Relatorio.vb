@@ -29,6 +29,13 @@ Public Class Classe_Vendas_Por_Cliente_ABC_Relatorio
         End Set
     End Property
 
+    ''' <summary>The customer filter (Detalhe_Cliente), under the name the ABC screen gives it.</summary>
+    Public ReadOnly Property Detalhe_Cli_For As S9_Utilitarios_Dados.Detalhes_Sub_Tabela(Of S9_Classe_Dados.Cli_For)
+        Get
+            Return Detalhe_Cliente
+        End Get
+    End Property
+
     Protected Overrides Sub Validar()
         MyBase.Validar()
         If Percentual_A <= 0 Then Throw New Campo_Obrigatorio_Branco("Percentual para produtos A")
