@@ -967,6 +967,16 @@ Public Class Classe_Configuracoes_Tela_Saida
         End Set
     End Property
 
+    ''' <summary>Whether the customer's credit limit is checked when he is typed on a sale.</summary>
+    Public Property VERIFICA_LIMITE_CREDITO As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar_Campo(value)
+        End Set
+    End Property
+
     Public Property PERGUNTA_TRANSFROMAR_TROCO_EM_CREDITO As Boolean
         Get
             Return Ler(False)

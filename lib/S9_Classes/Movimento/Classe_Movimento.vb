@@ -754,6 +754,13 @@ Public MustInherit Class Classe_Movimento
         End Get
     End Property
 
+    ''' <summary>Whether the customer's credit limit is checked on this screen (VERIFICA_LIMITE_CREDITO of its settings).</summary>
+    Public ReadOnly Property Verifica_Limite_Credito As Boolean
+        Get
+            Return Configuracoes_Movimento.VERIFICA_LIMITE_CREDITO
+        End Get
+    End Property
+
     ''' <summary>Days after the due date before an account counts as overdue (PRAZO_DIAS_APOS_VENCIMENTO_CONSIDERAR_ATRASO).</summary>
     Public ReadOnly Property Prazo_Dias_Considerar_Atraso_Contas As Integer
         Get
