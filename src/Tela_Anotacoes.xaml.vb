@@ -331,7 +331,7 @@ Partial Public Class Tela_Anotacoes
         Controlador.Pesquisa_Codigo(Ordem_Anotacao)
 
         'Retira o foco dos campos para não tentar validar
-        B_Anterior.Focus()
+        B_Voltar.Focus()
         For Each UC As Object In Grid_Conteudo.Children
             If TypeOf UC Is System.Windows.Controls.UserControl Then
                 CType(UC, System.Windows.Controls.UserControl).Focus()
