@@ -1,0 +1,10 @@
+''' <summary>A product of the stock report with its stock (the effected entries less exits), or a class with the stock of its products added up.</summary>
+Public Class Linha_Estoque_Relatorio
+
+    Public Property Ordem As Integer
+    Public Property Codigo As String
+    Public Property Nome As String
+    Public Property Classe As String
+    Public Property Estoque As Decimal
+
+End Class
