@@ -508,4 +508,15 @@ Public Class Financeiro_Contas
         End Set
     End Property
 
+    ''' <summary>The lot a card slip was joined in (the name given on the card lot list).</summary>
+    Private _Lote_Cartao As String
+    Public Property Lote_Cartao As String
+        Get
+            Return _Lote_Cartao
+        End Get
+        Set(value As String)
+            SetProperty(_Lote_Cartao, value)
+        End Set
+    End Property
+
 End Class
