@@ -29,4 +29,10 @@ Public Class Compromissos_Testes
         Assert.Equal(1, CInt(CObj(Dias(1)).Soma))
     End Sub
 
+    <Fact>
+    Public Sub Calendario_Divide_A_Meia_Hora_Antes_O_Compromisso_E_A_Sobra_Depois()
+        Dim Item As New View_Compromissos With {.Hora_Inicial = New Date(2026, 3, 10, 9, 10, 0), .Hora_Final = New Date(2026, 3, 10, 10, 40, 0)}
+        Assert.Equal({"10*", "90*", "20*"}, S9_Telas.Compromissos.Converters.Calculo_Tamanho_Calendario.Calcular_Tamanhos(Item))
+    End Sub
+
 End Class

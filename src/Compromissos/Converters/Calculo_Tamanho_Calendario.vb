@@ -58,10 +58,7 @@ Namespace Compromissos.Converters
 
 
             'Cria o array com os tamanhos
-            Calcular_Tamanhos = New String(2) {}
-            Calcular_Tamanhos(0) = CStr(Qtd_Min_Cabecalho) & "*"
-            Calcular_Tamanhos(1) = CStr(Qtd_Min_Tarde) & "*"
-            Calcular_Tamanhos(2) = CStr(Qtd_Min_Final) & "*"
+            Calcular_Tamanhos = {CStr(Qtd_Min_Cabecalho) & "*", CStr(Qtd_Min_Tarde) & "*", CStr(Qtd_Min_Final) & "*"}
         End Function
 
 
