@@ -957,4 +957,26 @@ Public Class Movimento
         End Set
     End Property
 
+    Private _ICMS_Simples_Base_Somado As Decimal
+    ''' <summary>The items' Simples Nacional ICMS credit bases summed.</summary>
+    Public Property ICMS_Simples_Base_Somado As Decimal
+        Get
+            Return _ICMS_Simples_Base_Somado
+        End Get
+        Set(value As Decimal)
+            SetProperty(_ICMS_Simples_Base_Somado, value)
+        End Set
+    End Property
+
+    Private _ICMS_Simples_Valor_Somado As Decimal
+    ''' <summary>The items' Simples Nacional ICMS credits summed.</summary>
+    Public Property ICMS_Simples_Valor_Somado As Decimal
+        Get
+            Return _ICMS_Simples_Valor_Somado
+        End Get
+        Set(value As Decimal)
+            SetProperty(_ICMS_Simples_Valor_Somado, value)
+        End Set
+    End Property
+
 End Class

@@ -786,4 +786,48 @@ Public Class View_Movimento_Prod_Serv
         End Set
     End Property
 
+    Private _Frete_Valor As Decimal
+    ''' <summary>The item's share of the note's freight (vFrete of an imported note).</summary>
+    Public Property Frete_Valor As Decimal
+        Get
+            Return _Frete_Valor
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Frete_Valor, value)
+        End Set
+    End Property
+
+    Private _Despesa_Acessoria As Decimal
+    ''' <summary>The item's accessory expenses (vOutro of an imported note).</summary>
+    Public Property Despesa_Acessoria As Decimal
+        Get
+            Return _Despesa_Acessoria
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Despesa_Acessoria, value)
+        End Set
+    End Property
+
+    Private _ICMS_Simples_Base As Decimal
+    ''' <summary>Base of the ICMS credit of a Simples Nacional supplier.</summary>
+    Public Property ICMS_Simples_Base As Decimal
+        Get
+            Return _ICMS_Simples_Base
+        End Get
+        Set(value As Decimal)
+            SetProperty(_ICMS_Simples_Base, value)
+        End Set
+    End Property
+
+    Private _ICMS_Simples_Valor As Decimal
+    ''' <summary>ICMS credit of a Simples Nacional supplier (pCredSN).</summary>
+    Public Property ICMS_Simples_Valor As Decimal
+        Get
+            Return _ICMS_Simples_Valor
+        End Get
+        Set(value As Decimal)
+            SetProperty(_ICMS_Simples_Valor, value)
+        End Set
+    End Property
+
 End Class

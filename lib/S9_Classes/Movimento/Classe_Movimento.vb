@@ -395,6 +395,57 @@ Public MustInherit Class Classe_Movimento
         End Get
     End Property
 
+    Private _Totalizador_Exportacao As Movimento
+
+    ''' <summary>A second row of totals, worked out from the items apart from the movement's own (the imported note's and the complementary note's totals).</summary>
+    Public ReadOnly Property Totalizador_Exportacao As Movimento
+        Get
+            If _Totalizador_Exportacao Is Nothing Then _Totalizador_Exportacao = New Movimento
+            Return _Totalizador_Exportacao
+        End Get
+    End Property
+
+    Private Function Somar(Valor As Func(Of Movimento_Item, Decimal), Optional Servicos As Boolean? = Nothing) As Decimal
+        Dim Servico = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Tipos_Prod_Serv.Servico))
+        Return Controlador_Itens.Lista_Sem_Excluidos.
+            Where(Function(I) Not Servicos.HasValue OrElse (I.Linha_Banco_Dados.Tipo = Servico) = Servicos.Value).Sum(Valor)
+    End Function
+
+    ''' <summary>The items' freight summed into the row of totals given.</summary>
+    Public Sub Calcula_Frete_Valor_Somado(Totalizador As Movimento)
+        Totalizador.Frete_Valor_Somado = Somar(Function(I) I.Linha_Banco_Dados.Frete_Valor)
+    End Sub
+
+    ''' <summary>The items' accessory expenses summed into the row of totals given.</summary>
+    Public Sub Calcula_Despesa_Acessoria_Somada(Totalizador As Movimento)
+        Totalizador.Despesa_Acessoria = Somar(Function(I) I.Linha_Banco_Dados.Despesa_Acessoria)
+    End Sub
+
+    ''' <summary>The items' Simples Nacional ICMS credit bases summed into the row of totals given.</summary>
+    Public Sub Calcula_ICMS_Simples_Base_Somado(Totalizador As Movimento)
+        Totalizador.ICMS_Simples_Base_Somado = Somar(Function(I) I.Linha_Banco_Dados.ICMS_Simples_Base)
+    End Sub
+
+    ''' <summary>The items' Simples Nacional ICMS credits summed into the row of totals given.</summary>
+    Public Sub Calcula_ICMS_Simples_Valor_Somado(Totalizador As Movimento)
+        Totalizador.ICMS_Simples_Valor_Somado = Somar(Function(I) I.Linha_Banco_Dados.ICMS_Simples_Valor)
+    End Sub
+
+    ''' <summary>The products' totals before their discounts summed into the row of totals given.</summary>
+    Public Sub Calcula_Preco_Total_Prod_Sem_Desc_Somado(Totalizador As Movimento)
+        Totalizador.Preco_Total_Prod_Sem_Desconto_Somado = Somar(Function(I) I.Preco_Total_Sem_Desconto, False)
+    End Sub
+
+    ''' <summary>The services' totals before their discounts summed into the row of totals given.</summary>
+    Public Sub Calcula_Preco_Total_Serv_Sem_Desc_Somado(Totalizador As Movimento)
+        Totalizador.Preco_Total_Serv_Sem_Desconto_Somado = Somar(Function(I) I.Preco_Total_Sem_Desconto, True)
+    End Sub
+
+    ''' <summary>The items' discounts summed into the row of totals given.</summary>
+    Public Sub Calcula_Desconto_Valor_Somado(Totalizador As Movimento)
+        Totalizador.Desconto_Valor_Somado = Somar(Function(I) I.Preco_Total_Sem_Desconto - I.Preco_Total_Com_Desconto)
+    End Sub
+
     ''' <summary>While set, Calcula_Campos_Totalizadores leaves the totals as they are (the screen sets several values first).</summary>
     Public Property FLAG_Nao_Calcular_Campos_Totalizadores As Boolean
 
