@@ -84,6 +84,7 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Movimento, "NF-e: Endereços dos WebServices", "NFe_WebServices", Function() New Tela_NFe_Webservices(S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe))
         Entrada(Menu_Principal.Movimento, "Vendas Pendentes para Entrega Futura", "Saidas", Function() New Tela_Movimento_Prod_Serv_VEF_Visualizacao)
         Entrada(Menu_Principal.Movimento, "Saídas em Aberto", "Saidas", Function() New UC_Movimentos_Pendentes_Sair)
+        Entrada(Menu_Principal.Movimento, "Saída Especial", "Saidas", Function() New TelaSaidaEspecial)
         Entrada(Menu_Principal.Movimento, "Ordem de Serviço: Configurações Gerais", "Configuracoes_Gerais_OS", Function() If(Ambiente.Fiscal.Geral.Executando_Fiscal, New Tela_Movimento_Ordem_Servico_Configuracoes_Gerais_Fiscal, New Tela_Movimento_Ordem_Servico_Configuracoes_Gerais))
         Entrada(Menu_Principal.Escritorio, "Configuração de Impressoras", "Configuracao_Impressoras", Function() New Tela_Configuracao_Impressoras)
         Entrada(Menu_Principal.Escritorio, "Parâmetros Fiscais da Filial", "Parametros_Fiscais_Filial", Function() New UC_Fiscal_Gravar_Config_Filial)
