@@ -29,5 +29,7 @@ Public Interface IFinanceiro_Contas
     Property Valor_Taxa As Decimal
     Property Valor_Total As Decimal
     Property Valor_Total_Cobrado As Decimal
+    Property Valor_Juros As Decimal
+    Property Ordem_Conta_Bancaria As Integer
 
 End Interface

@@ -258,7 +258,7 @@ Public Class Financeiro_Contas
     End Property
 
     Private _Valor_Juros As Decimal
-    Public Property Valor_Juros As Decimal
+    Public Property Valor_Juros As Decimal Implements IFinanceiro_Contas.Valor_Juros
         Get
             Return _Valor_Juros
         End Get
@@ -358,7 +358,7 @@ Public Class Financeiro_Contas
     End Property
 
     Private _Ordem_Conta_Bancaria As Integer
-    Public Property Ordem_Conta_Bancaria As Integer
+    Public Property Ordem_Conta_Bancaria As Integer Implements IFinanceiro_Contas.Ordem_Conta_Bancaria
         Get
             Return _Ordem_Conta_Bancaria
         End Get

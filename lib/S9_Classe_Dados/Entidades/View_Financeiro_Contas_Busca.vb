@@ -277,4 +277,24 @@ Public Class View_Financeiro_Contas_Busca
         End Set
     End Property
 
+    Private _Valor_Juros As Decimal
+    Public Property Valor_Juros As Decimal Implements IFinanceiro_Contas.Valor_Juros
+        Get
+            Return _Valor_Juros
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Valor_Juros, value)
+        End Set
+    End Property
+
+    Private _Ordem_Conta_Bancaria As Integer
+    Public Property Ordem_Conta_Bancaria As Integer Implements IFinanceiro_Contas.Ordem_Conta_Bancaria
+        Get
+            Return _Ordem_Conta_Bancaria
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Conta_Bancaria, value)
+        End Set
+    End Property
+
 End Class

@@ -7,7 +7,8 @@ Imports S9_Utilitarios_Dados
 ''' <summary>
 ''' The return of cheques and titles chosen on the accounts maintenance list (Lista_Cheques): what the return form
 ''' asks (the cash register, the date, the level 3 account, the description, the interest and the bank's charges in
-''' money) and its checks. Tipo_Acao is the group of accounts worked on.
+''' money) and its checks, with the cheques whose deposit is not consolidated yet (Verifica_Consolidado). Tipo_Acao is
+''' the group of accounts worked on.
 ''' </summary>
 Public Class Classe_Financeiro_Contas_Manutencao_Devolucoes_v2
     Inherits Classe_Financeiro_Contas_Manutencao_v2
@@ -73,5 +74,21 @@ Public Class Classe_Financeiro_Contas_Manutencao_Devolucoes_v2
         If Ordem(Detalhe_Plano_Contas3) = 0 Then Throw New Campo_Obrigatorio_Branco("Plano de Contas 3")
         If Valor_Juros_Reais < 0 OrElse Valor_Taxa_Reais < 0 Then Throw New Campo_Incorreto("Valor", "Juros e tarifas não podem ser negativos.")
     End Sub
+
+    ''' <summary>
+    ''' The text of the cheques of Cheques whose deposit (their bank entry) is not consolidated yet, one a line;
+    ''' empty when all of them may be returned.
+    ''' </summary>
+    Public Function Verifica_Consolidado(Cheques As IEnumerable(Of IFinanceiro_Contas)) As String
+        Dim Ordens = Cheques.Select(Function(C) C.Ordem).ToList()
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Contas = Contexto.Set(Of Financeiro_Contas)().Where(Function(C) Ordens.Contains(C.Ordem)).ToList()
+            Dim Lancamentos = Contas.Select(Function(C) C.Ordem_Lancamento_Bancario).ToList()
+            Dim Consolidados = Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)().
+                Where(Function(L) Lancamentos.Contains(L.Ordem) AndAlso L.Consolidado).Select(Function(L) L.Ordem).ToList()
+            Return String.Join(vbCrLf, Contas.Where(Function(C) Not Consolidados.Contains(C.Ordem_Lancamento_Bancario)).
+                Select(Function(C) "O depósito do cheque " & C.Cheque_Numero & " (conta " & C.Ordem & ") ainda não foi consolidado."))
+        End Using
+    End Function
 
 End Class
