@@ -11,4 +11,14 @@ Public Class Classe_Configuracoes_Tela_Entrada
         MyBase.New(Enumerador.Movimento.Telas.Telas_Movimento.Entrada)
     End Sub
 
+    ''' <summary>Whether an item keeps the discount percentage typed on the item before it when the supplier has no discount of his own.</summary>
+    Public Property MANTER_DESCONTO_PERC As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar_Campo(value)
+        End Set
+    End Property
+
 End Class

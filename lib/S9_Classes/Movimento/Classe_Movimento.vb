@@ -805,6 +805,14 @@ Public MustInherit Class Classe_Movimento
         End Get
     End Property
 
+    ''' <summary>Whether the item's price table may be changed: the settings let the default table change and the person has no table of his own.</summary>
+    Public ReadOnly Property Habilita_Tabela_Preco As Boolean
+        Get
+            Return Configuracoes_Movimento.ALTERAR_TABELA_PADRAO AndAlso
+                   (Controlador_Cli_For.Linha Is Nothing OrElse Controlador_Cli_For.Linha.Ordem_Tabelas_Preco = 0)
+        End Get
+    End Property
+
     ''' <summary>Whether the customer's credit limit is checked on this screen (VERIFICA_LIMITE_CREDITO of its settings).</summary>
     Public ReadOnly Property Verifica_Limite_Credito As Boolean
         Get
