@@ -130,6 +130,7 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Compromissos", "Relatorio_Compromissos", Function() New Tela_Rel_Compromissos)
         Entrada(SubMenu_Relatorios, "A Fazer", "Relatorio_A_Fazer", Function() New Tela_Rel_A_Fazer)
         Entrada(SubMenu_Relatorios, "Agenda", "Relatorio_Agenda", Function() New Tela_Rel_Agenda)
+        Entrada(SubMenu_Relatorios, "Mensagens", "Relatorio_Mensagens", Function() New Tela_Rel_Mensagens)
         Entrada(SubMenu_Relatorios, "Contas a Receber em Cartões", "Relatorio_Contas_Receber_Cartoes", Function() New Tela_Relatorio_Contas_Receber_Cartao_Credito)
         Entrada(SubMenu_Relatorios, "Produtos Reservados", "Relatorio_Produtos_Reservados", Function() New Tela_Rel_Produtos_Reservados)
         Entrada(SubMenu_Relatorios, "Financeiro Geral", "Relatorio_Financeiro_Geral", Function() New Tela_Rel_Financeiro_Geral)
