@@ -35,6 +35,12 @@ Public Class Financeiro2_Devolucoes_Lote_Testes
     End Sub
 
     <Fact>
+    Public Sub Juros_E_Tarifas_Da_Devolucao_Se_Repartem_Pelo_Valor_Dos_Cheques_Sem_Perder_Centavos()
+        Assert.Equal({3.33D, 3.33D, 3.34D}, Classe_Financeiro_Contas_Manutencao_Devolucoes_Depositados_v2.Ratear(10D, {100D, 100D, 100D}).ToArray())
+        Assert.Equal({2.5D, 7.5D}, Classe_Financeiro_Contas_Manutencao_Devolucoes_Depositados_v2.Ratear(10D, {50D, 150D}).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub Devolucao_De_Descontados_Pede_O_Banco_So_Com_Mais_De_Uma_Conta()
         Dim Controlador As New Classe_Financeiro_Contas_Manutencao_Devolucoes_Descontados_v2(Pagar_Receber.Pagar, Tela_De_Origem.Devolucao_Recebimento) With {.Descricao_Historico = "Devolução ao banco"}
         Informar(Controlador.Detalhe_Caixa, 3)
