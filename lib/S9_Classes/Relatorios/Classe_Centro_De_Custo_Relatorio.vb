@@ -41,9 +41,7 @@ Public Class Classe_Centro_De_Custo_Relatorio
 
     Public Sub Validar()
         If Not Ambiente.Seguranca.Habilita_Corporate Then Throw New Campo_Corporate("Filial", Ambiente.Sistema.Mensagem_Padrao_Para_Corporate)
-        If Not Data_Inicial.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Inicial", "O campo 'Data Inicial' deve ser preenchido.")
-        If Not Data_Final.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Final", "O campo 'Data Final' deve ser preenchido.")
-        If Data_Final.Value.Date < Data_Inicial.Value.Date Then Throw New Campo_Obrigatorio_Branco("Data Final", "A data final não pode ser anterior à data inicial.")
+        Validar_Periodo()
         If Not Lista_Filtrado.Contains(Filtrado) Then Throw New Campo_Obrigatorio_Branco("Filtrar por", "Escolha a data pela qual filtrar.")
         If Not Lista_Tipo.Contains(Tipo) Then Throw New Campo_Obrigatorio_Branco("Tipo", "Escolha o tipo do relatório.")
     End Sub

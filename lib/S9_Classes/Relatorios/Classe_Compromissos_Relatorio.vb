@@ -33,9 +33,7 @@ Public Class Classe_Compromissos_Relatorio
     Public Property Linhas As New List(Of View_Compromissos)
 
     Public Sub Validar()
-        If Not Data_Inicial.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Inicial", "O campo 'Data Inicial' deve ser preenchido.")
-        If Not Data_Final.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Final", "O campo 'Data Final' deve ser preenchido.")
-        If Data_Final.Value.Date < Data_Inicial.Value.Date Then Throw New Campo_Obrigatorio_Branco("Data Final", "A data final não pode ser anterior à data inicial.")
+        Validar_Periodo()
     End Sub
 
     ''' <summary>The appointments starting in the period, of the employee when given (else all), in the order asked.</summary>

@@ -41,9 +41,7 @@ Public Class Classe_Estatistica_Orcamento_Relatorio
 
     ''' <summary>Validates the period and reads the quotes; Pesquisa_Concluida tells the end (or the error of the reading).</summary>
     Public Sub Pesquisar()
-        If Not Data_Inicial.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Inicial", "O campo 'Data Inicial' deve ser preenchido.")
-        If Not Data_Final.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Final", "O campo 'Data Final' deve ser preenchido.")
-        If Data_Final.Value.Date < Data_Inicial.Value.Date Then Throw New Campo_Obrigatorio_Branco("Data Final", "A data final não pode ser anterior à data inicial.")
+        Validar_Periodo()
         Dim Erro As Exception = Nothing
         Try
             Dim Orcamento = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Saida.Orcamento))

@@ -89,9 +89,7 @@ Public Class Classe_Logs_Relatorio
     ''' (Campo_Corporate) unless the licence grants the Corporate edition.
     ''' </summary>
     Public Sub Validar()
-        If Not Data_Inicial.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Inicial", "O campo 'Data Inicial' deve ser preenchido.")
-        If Not Data_Final.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Final", "O campo 'Data Final' deve ser preenchido.")
-        If Data_Final.Value.Date < Data_Inicial.Value.Date Then Throw New Campo_Obrigatorio_Branco("Data Final", "A data final não pode ser anterior à data inicial.")
+        Validar_Periodo()
         If Not Ambiente.Seguranca.Habilita_Corporate Then
             If Not String.IsNullOrWhiteSpace(Modulo) Then Throw New Campo_Corporate("Módulo", Ambiente.Sistema.Mensagem_Padrao_Para_Corporate)
             If Not String.IsNullOrWhiteSpace(Nome_Estacao) Then Throw New Campo_Corporate("Nome da Estação", Ambiente.Sistema.Mensagem_Padrao_Para_Corporate)

@@ -37,9 +37,7 @@ Public Class Classe_Movimentacao_Produto_Serie_Relatorio
     ''' <summary>Product and dates required, the final date not before the first.</summary>
     Public Sub Validar()
         If Ordem(Detalhe_Produto) = 0 Then Throw New Campo_Obrigatorio_Branco("Produto", "O campo 'Produto' deve ser preenchido.")
-        If Not Data_Inicial.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Inicial", "O campo 'Data Inicial' deve ser preenchido.")
-        If Not Data_Final.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Final", "O campo 'Data Final' deve ser preenchido.")
-        If Data_Final.Value.Date < Data_Inicial.Value.Date Then Throw New Campo_Obrigatorio_Branco("Data Final", "A data final não pode ser anterior à data inicial.")
+        Validar_Periodo()
     End Sub
 
     ''' <summary>Validates the filters and reads the movements of the serial numbers; Terminou_Pesquisa follows.</summary>

@@ -25,9 +25,7 @@ Public Class Classe_Produtos_Reservados_Relatorio
     Public Property Itens As New List(Of Linha_Produto_Reservado)
 
     Public Sub Validar()
-        If Not Data_Inicial.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Inicial", "O campo 'Data Inicial' deve ser preenchido.")
-        If Not Data_Final.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Final", "O campo 'Data Final' deve ser preenchido.")
-        If Data_Final.Value.Date < Data_Inicial.Value.Date Then Throw New Campo_Obrigatorio_Branco("Data Final", "A data final não pode ser anterior à data inicial.")
+        Validar_Periodo()
     End Sub
 
     ''' <summary>Validates the period and reads the items reserved; Pesquisa_Concluida tells the end (or the error of the reading).</summary>

@@ -1,3 +1,5 @@
+Imports S9_Excecao.Excecoes.Validacao
+
 ''' <summary>
 ''' The period a report or an export reads (Data_Inicial to Data_Final); by default from the first day of the month
 ''' to today, or the dates its class gives.
@@ -34,5 +36,12 @@ Public MustInherit Class Classe_Relatorio_Periodo
             SetProperty(_Data_Final, value)
         End Set
     End Property
+
+    ''' <summary>Both dates are required and the final one may not come before the initial one.</summary>
+    Public Sub Validar_Periodo()
+        If Not Data_Inicial.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Inicial", "O campo 'Data Inicial' deve ser preenchido.")
+        If Not Data_Final.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Final", "O campo 'Data Final' deve ser preenchido.")
+        If Data_Final.Value.Date < Data_Inicial.Value.Date Then Throw New Campo_Obrigatorio_Branco("Data Final", "A data final não pode ser anterior à data inicial.")
+    End Sub
 
 End Class
