@@ -436,6 +436,16 @@ Public Class Classe_Configuracoes_Tela_Saida
         End Set
     End Property
 
+    ''' <summary>How a discount on the whole sale treats items sold at a promotional price (Desconto_Precos_Promocionais).</summary>
+    Public Property DESCONTO_PRECOS_PROMOCIONAIS As Integer
+        Get
+            Return Ler(0)
+        End Get
+        Set(value As Integer)
+            Gravar_Campo(value)
+        End Set
+    End Property
+
     Public Property CTRL_A_AUMENTA_PRECO_UN As Boolean
         Get
             Return Ler(False)

@@ -216,6 +216,13 @@ Public MustInherit Class Classe_Movimento
         Return New Classe_Configuracoes_Tela_Saida(_Tipo_Tela)
     End Function
 
+    ''' <summary>How the screen's settings let a discount on the whole movement fall on promotional prices.</summary>
+    Public ReadOnly Property Limite_Desconto_Preco_Promocional As S9_Ambiente.Enumerador.Movimento.Desconto_Precos_Promocionais
+        Get
+            Return CType(Configuracoes_Movimento.DESCONTO_PRECOS_PROMOCIONAIS, S9_Ambiente.Enumerador.Movimento.Desconto_Precos_Promocionais)
+        End Get
+    End Property
+
     ''' <summary>The cash register the screen's settings give for receiving (0: the current one).</summary>
     Public ReadOnly Property Ordem_Caixa_Padrao As Integer
         Get
