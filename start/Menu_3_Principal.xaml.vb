@@ -101,6 +101,7 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Escritorio, "Administração do Chat", "Administracao_Chat", Function() New Tela_Administracao_Chat)
         Entrada(Menu_Principal.Escritorio, "Documentos - Manutenção", "Cadastro_Documentos", Function() New DocumentosManutencaoScreen)
         Entrada(Menu_Principal.Escritorio, "Layouts de E-mail", "Configuracoes_Layout_Email", Function() If(Ambiente.Fiscal.Geral.Executando_Fiscal, New Tela_Configuracao_Layout_Email_Fiscal, New Tela_Configuracao_Layout_Email))
+        Entrada(Menu_Principal.Escritorio, "Servidores de E-mail - Busca", "Configuracoes_Servidor_Email", Function() New Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Configuracoes_Email, S9_Classe_Dados.Configuracoes_Email, S9_Classes.Classe_Configuracoes_Email, Tela_Configuracoes_Email)("Servidores de E-mail - Busca", {"Busca_Simples"}, "Estilo_Expander_Busca_Escritorio", "Estilo_Borda_Externa_Escritorio", "Configuracao", Nothing, Nothing, Nothing, False, False, Nothing, "", "Últimos Acessados", Nothing, True, Nothing, False, Ambiente.Versao_Shop.Normal))
         Entrada(Menu_Principal.Escritorio, "Abrir / Fechar Dias", "Abrir_Fechar_Dias", Function() New Tela_Abrir_Fechar_Dias)
         Entrada(Menu_Principal.Escritorio, "Configuração de Fontes", "Configuracao_Fontes", Function() New Tela_Configuracao_Fontes)
         Entrada(Menu_Principal.Escritorio, "Informações do Sistema e Banco de Dados", "Informacoes_Sistema_BD", Function() New Tela_Informacoes_Sistema_BD)

@@ -147,6 +147,28 @@ Public Class Espera_Circular
         Modulo_Animacoes.Exibir_Sobre(Me, Dono)
     End Sub
 
+    ''' <summary>
+    ''' Shows a new overlay over the panel Dono (disabling it when Desabilitar), with its message, after Atraso ms, in
+    ''' Tempo ms, of the size given (0: its own); Ocultar_Tela takes it away.
+    ''' </summary>
+    Public Shared Function Mostrar(Dono As UIElement, Desabilitar As Boolean, Optional Mensagem As String = "", Optional Mensagem_Auxiliar As String = "",
+                                   Optional Tempo As Integer = 300, Optional Atraso As Integer = 0, Optional Escurecer As Boolean = True,
+                                   Optional Largura As Double = 0, Optional Altura As Double = 0, Optional Margem As Thickness? = Nothing,
+                                   Optional Espessura_Barras As Double = 0, Optional Quantidade_Barras As Integer = 0,
+                                   Optional Estilo_Barras As String = "", Optional Estilo_Fundo As String = "", Optional Estilo_Borda As String = "") As Espera_Circular
+        Dim Espera As New Espera_Circular
+        Espera.Mensagem.Text = If(Mensagem, "")
+        If Not String.IsNullOrEmpty(Mensagem_Auxiliar) Then
+            Espera.Mensagem_Auxilixar.Text = Mensagem_Auxiliar
+            Espera.Mensagem_Auxilixar.Visibility = Visibility.Visible
+        End If
+        If Largura > 0 Then Espera.Width = Largura
+        If Altura > 0 Then Espera.Height = Altura
+        Espera._Ativo = True
+        Modulo_Animacoes.Exibir_Tela(Espera, Dono, If(Desabilitar, Dono, Nothing), Desabilitar, Tempo, Atraso, Escurecer, Nothing, Margem)
+        Return Espera
+    End Function
+
     Private Shared _Atual As Espera_Circular
 
     ''' <summary>Shows the screen's wait overlay over Tela_Raiz with Tela_Em_Si disabled (one at a time: a previous one leaves);
