@@ -1,3 +1,4 @@
+Imports S9_Ambiente.Enumerador
 Imports S9_Ambiente.Enumerador.Financeiro
 Imports S9_Classe_Dados
 
@@ -53,5 +54,64 @@ Public Class Classe_Cli_For_Movimento
     Public Function Acha1_Movimento_Ordem(Ordem As Integer) As Boolean
         Return Acha1(Ordem, False, True)
     End Function
+
+    ''' <summary>Reads Linha again from the database (another screen may have changed it); False when it is gone.</summary>
+    Public Function Acha1_Recarregar() As Boolean
+        If Linha Is Nothing OrElse Linha.Ordem = 0 Then Return False
+        Return Acha1(Linha.Ordem, False, True)
+    End Function
+
+    ''' <summary>Points each sub-table of the register (branch, sellers, class, bank account, carrier, default operations) at the row Linha names.</summary>
+    Public Sub Localiza_Sub_Tabelas()
+        If Linha Is Nothing Then Exit Sub
+        Detalhe_Filial.Valor_Salvar = Chave(Linha.Ordem_Filial)
+        Detalhe_Vendedor1.Valor_Salvar = Chave(Linha.Ordem_Vendedor)
+        Detalhe_Vendedor2.Valor_Salvar = Chave(Linha.Ordem_Vendedor2)
+        Detalhe_Classe_Cli_For.Valor_Salvar = Chave(Linha.Ordem_Classe)
+        Detalhe_Conta_Bancaria.Valor_Salvar = Chave(Linha.Ordem_Conta_Cobranca)
+        Detalhe_Transportadora.Valor_Salvar = Chave(Linha.Ordem_Transportadora)
+        Detalhe_Op_Saida.Valor_Salvar = Chave(Linha.Ordem_Operacao_Padrao_Saida)
+        Detalhe_Op_Entrada.Valor_Salvar = Chave(Linha.Ordem_Operacao_Padrao_Entrada)
+    End Sub
+
+    Private Shared Function Chave(Ordem As Integer) As Object
+        Return If(Ordem = 0, Nothing, CObj(Ordem))
+    End Function
+
+    ''' <summary>How many reservations the customer has open (exits of a reservation operation neither effected nor undone).</summary>
+    Public ReadOnly Property Reservas_Abertas As Integer
+        Get
+            Return Movimentos_Abertos(Codigos(Operacao_Saida.Reserva))
+        End Get
+    End Property
+
+    ''' <summary>How many sales orders the customer has open (orders whose goods were neither delivered nor the order undone).</summary>
+    Public ReadOnly Property Encomendas_Abertas As Integer
+        Get
+            Return Movimentos_Abertos(Codigos(Operacao_Saida.Pedido_Venda, Operacao_Saida.PEDIDO_DE_VENDA))
+        End Get
+    End Property
+
+    ''' <summary>How many purchase orders the supplier has open (neither received nor undone).</summary>
+    Public ReadOnly Property Pedidos_Abertos As Integer
+        Get
+            Return Movimentos_Abertos(Codigos(Operacao_Entrada.Pedido_Compra, Operacao_Entrada.Pedido_de_Compra))
+        End Get
+    End Property
+
+    Private Shared Function Codigos(ParamArray Tipos() As [Enum]) As List(Of String)
+        Return Tipos.Select(Function(T) CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(T))).ToList()
+    End Function
+
+    ''' <summary>How many movements of Linha of the operation kinds given are still open (stock not effected, not undone).</summary>
+    Private Function Movimentos_Abertos(Tipos As List(Of String)) As Integer
+        If Linha Is Nothing OrElse Linha.Ordem = 0 Then Return 0
+        Dim Ordem_Cli_For = Linha.Ordem
+        Using Contexto As New S9DbContext(S9DbContext.Conexao)
+            Return Contexto.Set(Of View_Movimento_Pesquisa)().Count(Function(M) M.Ordem_Cli_For = Ordem_Cli_For AndAlso Tipos.Contains(M.Tipo) AndAlso
+                                                                        Not M.Estoque_Efetivado AndAlso Not M.Desefetivado)
+        End Using
+    End Function
+
 
 End Class

@@ -836,6 +836,149 @@ Public MustInherit Class Classe_Movimento
 
 #End Region
 
+#Region "Troca de cliente e operação"
+    ''' <summary>Set by the screen once the movement's operation was changed (Troca_Operacao).</summary>
+    Public Property Trocou_Operacao As Boolean
+
+    ''' <summary>
+    ''' Changes the movement's operation to the one given. The employee must be allowed to use it
+    ''' and every item must still pass its validation under it; otherwise the previous operation
+    ''' stays and Troca_Operacao_Falhou lists the items refused and why.
+    ''' </summary>
+    Public Sub Troca_Operacao(Operacao As Operacoes)
+        Troca_Operacao(Operacao.Ordem, Operacao.Nome)
+    End Sub
+
+    Private Sub Troca_Operacao(Ordem_Operacao As Integer, Nome_Operacao As String)
+        Verificar_Operacao_Liberada_Funcionario(Ordem_Operacao)
+        Dim Anterior = Controlador_Operacoes.Linha
+        If Not Controlador_Operacoes.Acha1_Movimento_Ordem(Ordem_Operacao) Then
+            Controlador_Operacoes.Linha = Anterior
+            Throw New S9_Excecao.Excecoes.Movimento.Troca_Operacao_Falhou(New List(Of Erro_Troca_Operacao), "A operação '" & Nome_Operacao & "' não é uma operação de " & Entrada_Saida_Minusculo & ".")
+        End If
+        Dim Erros = Controlador_Itens.Validar_Itens()
+        If Erros.Count > 0 Then
+            Controlador_Operacoes.Linha = Anterior
+            Throw New S9_Excecao.Excecoes.Movimento.Troca_Operacao_Falhou(Erros_Troca_Operacao(Erros))
+        End If
+        Movimento_Alterado = True
+        RaiseEvent Concluiu_Acha1_Operacao()
+    End Sub
+
+    ''' <summary>The items an operation swap refused, each with the message of its validation.</summary>
+    Public Shared Function Erros_Troca_Operacao(Erros As IDictionary(Of Movimento_Item, Exception)) As List(Of Erro_Troca_Operacao)
+        Return Erros.Select(Function(E) New Erro_Troca_Operacao With {.Item = E.Key, .Mensagem = E.Value.Message}).ToList()
+    End Function
+
+    ''' <summary>
+    ''' Makes the customer (or supplier) given the movement's one. Its default operation of the
+    ''' movement's direction replaces the current one when the settings demand it
+    ''' (Exige_Operacao_Padrao: without one the change is refused) or let it
+    ''' (Alterar_Operacao_Padrao). Concluiu_Acha1_Cli_For tells the screen.
+    ''' </summary>
+    Public Sub Troca_Cli_For(Cli_For As View_Cli_For_Movimento, Ordem_Operacao_Padrao_Saida As Integer, Ordem_Operacao_Padrao_Entrada As Integer,
+                             Exige_Operacao_Padrao As Boolean, Alterar_Operacao_Padrao As Boolean)
+        Dim Ordem_Padrao = Operacao_Padrao_Cli_For(Entrada_Saida_Enum, Ordem_Operacao_Padrao_Saida, Ordem_Operacao_Padrao_Entrada)
+        If Exige_Operacao_Padrao AndAlso Ordem_Padrao = 0 Then
+            Throw New Campo_Incorreto("Cli_For", "O " & Titulo_Cli_For.ToLower & " '" & Cli_For.Nome & "' não tem operação padrão de " & Entrada_Saida_Minusculo & " e esta tela a exige.")
+        End If
+        If Not Controlador_Cli_For.Acha1_Movimento_Ordem(Cli_For.Ordem) Then
+            Throw New Campo_Incorreto("Cli_For", Titulo_Cli_For & " '" & Cli_For.Nome & "' não encontrado.")
+        End If
+        Dim Ordem_Atual = If(Controlador_Operacoes.Linha Is Nothing, 0, Controlador_Operacoes.Linha.Ordem)
+        If Ordem_Padrao <> 0 AndAlso Ordem_Padrao <> Ordem_Atual AndAlso (Exige_Operacao_Padrao OrElse Alterar_Operacao_Padrao) Then
+            Troca_Operacao(Ordem_Padrao, "padrão do " & Titulo_Cli_For.ToLower)
+        End If
+        Linha.Ordem_Cli_For = Cli_For.Ordem
+        Movimento_Alterado = True
+        RaiseEvent Concluiu_Acha1_Cli_For()
+    End Sub
+
+    ''' <summary>The person's default operation for a movement of the direction given (0: none).</summary>
+    Public Shared Function Operacao_Padrao_Cli_For(Entrada_Saida As Tipos_Operacao, Ordem_Operacao_Padrao_Saida As Integer, Ordem_Operacao_Padrao_Entrada As Integer) As Integer
+        Return If(Entrada_Saida = Tipos_Operacao.Entrada, Ordem_Operacao_Padrao_Entrada, Ordem_Operacao_Padrao_Saida)
+    End Function
+#End Region
+
+#Region "Nomes e mensagens"
+    ''' <summary>The screen that, during a card payment (TEF), issues the movement's fiscal document and prints the card receipt.</summary>
+    Public Property TEF_Envio_Nota As ITEF_Envio_Nota
+
+    ''' <summary>The name of the movement's note model (Linha.Modelo_Nota), as the logs write it.</summary>
+    Public ReadOnly Property Nome_Modelo_Nota As String
+        Get
+            Return Nome_Modelo(If(Linha Is Nothing, "", Linha.Modelo_Nota))
+        End Get
+    End Property
+
+    ''' <summary>The name of a note model code (55 NF-e, 65 NFC-e, 59 SAT CF-e; another code as it is).</summary>
+    Public Shared Function Nome_Modelo(Modelo_Nota As String) As String
+        Select Case If(Modelo_Nota, "").Trim()
+            Case "" : Return "Sem nota"
+            Case "55" : Return "NF-e (modelo 55)"
+            Case "65" : Return "NFC-e (modelo 65)"
+            Case "59" : Return "CF-e SAT (modelo 59)"
+            Case Else : Return "Modelo " & Modelo_Nota.Trim()
+        End Select
+    End Function
+
+    ''' <summary>The name of the movement's buyer presence indicator (Linha.Indicador_Presencial), as the logs write it.</summary>
+    Public ReadOnly Property Nome_Indicador_Presencial As String
+        Get
+            Return Nome_Indicador(If(Linha Is Nothing, "", Linha.Indicador_Presencial))
+        End Get
+    End Property
+
+    ''' <summary>The name of a buyer presence indicator code of the NF-e (indPres).</summary>
+    Public Shared Function Nome_Indicador(Indicador_Presencial As String) As String
+        Select Case If(Indicador_Presencial, "").Trim()
+            Case "", "0" : Return "Não se aplica"
+            Case "1" : Return "Operação presencial"
+            Case "2" : Return "Operação não presencial, pela internet"
+            Case "3" : Return "Operação não presencial, teleatendimento"
+            Case "4" : Return "NFC-e em operação com entrega a domicílio"
+            Case "5" : Return "Operação presencial, fora do estabelecimento"
+            Case Else : Return "Operação não presencial, outros"
+        End Select
+    End Function
+
+    ''' <summary>The name of the movement's price table (Linha.Ordem_Tabela_Preco; "" when none).</summary>
+    Public ReadOnly Property Nome_Tabela_Preco As String
+        Get
+            If Linha Is Nothing OrElse Linha.Ordem_Tabela_Preco = 0 Then Return ""
+            Dim Ordem = Linha.Ordem_Tabela_Preco
+            Using Contexto As New S9DbContext(S9DbContext.Conexao)
+                Return If(Contexto.Set(Of Tabelas_Preco)().Where(Function(T) T.Ordem = Ordem).Select(Function(T) T.Nome).FirstOrDefault(), "")
+            End Using
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The message the current branch keeps for the customer's city, or else for his state, for the
+    ''' kind of display given (table Mensagem_Cidade_Estado); "" when there is none.
+    ''' </summary>
+    Public Function Pesquisar_Mensagem_Cidade_Estado(Tipo_Exibicao As Mensagens_Cidade_Estado_Tipo_Exibicao) As String
+        If Controlador_Cli_For.Linha Is Nothing OrElse Controlador_Cli_For.Linha.Ordem_Cidade = 0 Then Return ""
+        Dim Ordem_Cidade = Controlador_Cli_For.Linha.Ordem_Cidade
+        Dim Ordem_Filial = If(Ambiente.Filial_Atual.Instancia Is Nothing, 0, CInt(Ambiente.Filial_Atual.Instancia.Ordem))
+        Dim Exibicao = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Tipo_Exibicao))
+        Using Contexto As New S9DbContext(S9DbContext.Conexao)
+            Dim Cidade = Contexto.Set(Of Cidades)().FirstOrDefault(Function(C) C.Ordem = Ordem_Cidade)
+            If Cidade Is Nothing Then Return ""
+            Dim Mensagens = Contexto.Set(Of Mensagem_Cidade_Estado)().Where(Function(M) M.Ordem_Filial = Ordem_Filial AndAlso M.Tipo_Exibicao = Exibicao AndAlso M.Estado = Cidade.UF).ToList()
+            Return Mensagem_Da_Cidade(Mensagens, Cidade.Cidade)
+        End Using
+    End Function
+
+    ''' <summary>Among the messages of a state, the one of the city (Tipo C) or else the state's own (Tipo E); "" when none.</summary>
+    Public Shared Function Mensagem_Da_Cidade(Mensagens As IEnumerable(Of Mensagem_Cidade_Estado), Cidade As String) As String
+        Dim Da_Cidade = Mensagens.FirstOrDefault(Function(M) M.Tipo = "C" AndAlso String.Equals(If(M.Cidade, "").Trim(), If(Cidade, "").Trim(), StringComparison.OrdinalIgnoreCase))
+        If Da_Cidade IsNot Nothing Then Return If(Da_Cidade.Mensagem, "")
+        Dim Do_Estado = Mensagens.FirstOrDefault(Function(M) M.Tipo = "E")
+        Return If(Do_Estado Is Nothing, "", If(Do_Estado.Mensagem, ""))
+    End Function
+#End Region
+
 #Region "Log"
 
     ''' <summary>
