@@ -30,19 +30,19 @@ Partial Public Class Tela_Enviar_NFSe
 #End Region
 
 #Region "Propriedades"
-    Public ReadOnly Property Grid_Em_Si As Grid Implements ITela_Filha_Norn.Grid_Em_Si
+    Public ReadOnly Property Grid_Em_Si As Grid Implements ITela_Filha_Movimento.Grid_Em_Si
         Get
             Return Me.Tela_Em_Si
         End Get
     End Property
 
-    Public ReadOnly Property Grid_Raiz As Grid Implements ITela_Filha_Norn.Grid_Raiz
+    Public ReadOnly Property Grid_Raiz As Grid Implements ITela_Filha_Movimento.Grid_Raiz
         Get
             Return Me.Tela_Raiz
         End Get
     End Property
 
-    Public ReadOnly Property Retorno_Foco As FrameworkElement Implements ITela_Filha_Norn.Retorno_Foco
+    Public ReadOnly Property Retorno_Foco As FrameworkElement Implements ITela_Filha_Movimento.Retorno_Foco
         Get
             Return Me.B_Voltar
         End Get
@@ -57,7 +57,7 @@ Partial Public Class Tela_Enviar_NFSe
         End Set
     End Property
 
-    Public Property Controlador As Classe_Movimento_NFSe Implements ITela_Filha_Movimento.Controlador
+    Public Property Controlador As Classe_Movimento_NFSe
         Get
             Return Me._Controlador
         End Get
@@ -158,7 +158,7 @@ Partial Public Class Tela_Enviar_NFSe
     ''' Returns the control to the right of the current one, or B_Voltar when there is none, so
     ''' it never returns Nothing.
     ''' </summary>
-    Public Function Predict_Focus() As DependencyObject Implements ITela_Predict_Focus.Predict_Focus
+    Public Function Predict_Focus() As DependencyObject Implements ITela_Filha_Movimento.Predict_Focus
         ' Variavel de retorno
         Dim Controle_Retorno As Control
 
