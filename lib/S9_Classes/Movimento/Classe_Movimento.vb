@@ -979,6 +979,50 @@ Public MustInherit Class Classe_Movimento
     End Function
 #End Region
 
+#Region "Pessoa, operação padrão e casas decimais"
+    ''' <summary>The person of the movement (its customer or supplier): the same controller as Controlador_Cli_For.</summary>
+    Public ReadOnly Property Controlador_Pessoas As Classe_Cli_For_Movimento
+        Get
+            Return Controlador_Cli_For
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' For a screen that demands the customer's (supplier's) default operation: refuses a movement
+    ''' whose person has no default operation of its direction, or whose operation is another one.
+    ''' </summary>
+    Public Sub Verifica_Operacao_Padrao_Cli_For()
+        If Controlador_Cli_For.Linha Is Nothing OrElse Controlador_Cli_For.Linha.Ordem = 0 Then Exit Sub
+        Dim Ordem_Padrao = Operacao_Padrao_Cli_For(Entrada_Saida_Enum, Controlador_Cli_For.Linha.Ordem_Operacao_Padrao_Saida, Controlador_Cli_For.Linha.Ordem_Operacao_Padrao_Entrada)
+        If Ordem_Padrao = 0 Then
+            Throw New Campo_Incorreto("Operacao", "O " & Titulo_Cli_For.ToLower & " '" & Controlador_Cli_For.Linha.Nome & "' não tem operação padrão de " & Entrada_Saida_Minusculo & " e esta tela a exige.")
+        End If
+        If Controlador_Operacoes.Linha IsNot Nothing AndAlso Controlador_Operacoes.Linha.Ordem <> 0 AndAlso Controlador_Operacoes.Linha.Ordem <> Ordem_Padrao Then
+            Throw New Campo_Incorreto("Operacao", "Esta tela exige a operação padrão do " & Titulo_Cli_For.ToLower & " '" & Controlador_Cli_For.Linha.Nome & "'.")
+        End If
+    End Sub
+
+    ''' <summary>Whether an item of the movement has a unit price with more than two decimals (the SAT CF-e takes two).</summary>
+    Public ReadOnly Property Verifica_Se_Existem_Itens_Mais_2Decimais As Boolean
+        Get
+            Return Controlador_Itens.Lista_Sem_Excluidos.Any(Function(I) Mais_De_Duas_Decimais(I.Preco_Unitario))
+        End Get
+    End Property
+
+    Public Shared Function Mais_De_Duas_Decimais(Valor As Decimal) As Boolean
+        Return Math.Round(Valor, 2, MidpointRounding.AwayFromZero) <> Valor
+    End Function
+
+    ''' <summary>Rounds every item's unit price to two decimals (each item recomputes its totals) and totals the movement again.</summary>
+    Public Sub Alterar_Preco_Unitario_Para_Duas_Decimais()
+        For Each Item In Controlador_Itens.Lista_Sem_Excluidos
+            Item.Preco_Unitario = Math.Round(Item.Preco_Unitario, 2, MidpointRounding.AwayFromZero)
+        Next
+        Calcula_Campos_Totalizadores(Nothing)
+        Movimento_Alterado = True
+    End Sub
+#End Region
+
 #Region "Log"
 
     ''' <summary>
