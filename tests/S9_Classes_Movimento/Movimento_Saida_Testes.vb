@@ -14,4 +14,23 @@ Public Class Movimento_Saida_Testes
         Assert.Equal("", Classe_Movimento.Mensagem_Da_Cidade(Mensagens.Where(Function(M) M.Tipo = "C"), "Petrópolis"))
     End Sub
 
+    <Fact>
+    Public Sub Importar_Itens_Copia_Os_Validos_E_Devolve_Os_Recusados()
+        Dim Bom As New Movimento_Item_Saida With {.Quantidade = 2D, .Preco_Unitario = 10D}
+        Bom.Linha_Banco_Dados.Codigo = "A1"
+        Dim Ruim As New Movimento_Item_Saida With {.Quantidade = 0D, .Preco_Unitario = 5D}
+        Dim Apagado As New Movimento_Item_Saida With {.Quantidade = 1D, .Preco_Unitario = 5D}
+        Apagado.Linha_Banco_Dados.Linha_Excluida = True
+
+        Dim Destino As New Classe_Movimento_Saida_Tela_Saida(True)
+        Destino.Linha = New Movimento
+        Dim Erros = Destino.Importar_Itens({Bom, Ruim, Apagado}, Nothing)
+
+        Assert.Equal({Ruim}, Erros.Keys.ToArray())
+        Dim Copia = Assert.Single(Destino.Controlador_Itens.Lista_Sem_Excluidos)
+        Assert.NotSame(Bom, Copia)
+        Assert.Equal("A1", Copia.Linha_Banco_Dados.Codigo)
+        Assert.Equal(20D, Destino.Linha.Preco_Final_Somado)
+    End Sub
+
 End Class

@@ -351,6 +351,46 @@ Public Class Movimento_Item
 #End Region
 
 #Region "Vendedores"
+    Private WithEvents _Controlador_Vendedor_1 As Classe_Funcionarios
+    Private WithEvents _Controlador_Vendedor_2 As Classe_Funcionarios
+
+    ''' <summary>
+    ''' The item's first seller (Linha_Banco_Dados.Ordem_Vendedor), read on first use; the seller
+    ''' it reads next (Acha1_Movimento_Ordem), or none (Nova_Linha), becomes the item's.
+    ''' </summary>
+    Public ReadOnly Property Controlador_Vendedor_1 As Classe_Funcionarios
+        Get
+            If _Controlador_Vendedor_1 Is Nothing Then _Controlador_Vendedor_1 = Ler_Vendedor(_Linha_Banco_Dados.Ordem_Vendedor)
+            Return _Controlador_Vendedor_1
+        End Get
+    End Property
+
+    ''' <summary>The item's second seller (Linha_Banco_Dados.Ordem_Vendedor2), as Controlador_Vendedor_1.</summary>
+    Public ReadOnly Property Controlador_Vendedor_2 As Classe_Funcionarios
+        Get
+            If _Controlador_Vendedor_2 Is Nothing Then _Controlador_Vendedor_2 = Ler_Vendedor(_Linha_Banco_Dados.Ordem_Vendedor2)
+            Return _Controlador_Vendedor_2
+        End Get
+    End Property
+
+    Private Shared Function Ler_Vendedor(Ordem As Integer) As Classe_Funcionarios
+        Dim Controlador As New Classe_Funcionarios
+        If Ordem = 0 OrElse Not Controlador.Acha1_Movimento_Ordem(Ordem) Then Controlador.Nova_Linha()
+        Return Controlador
+    End Function
+
+    Private Sub _Controlador_Vendedor_1_PropertyChanged(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs) Handles _Controlador_Vendedor_1.PropertyChanged
+        If e.PropertyName = "Linha" Then _Linha_Banco_Dados.Ordem_Vendedor = Ordem_De(_Controlador_Vendedor_1.Linha)
+    End Sub
+
+    Private Sub _Controlador_Vendedor_2_PropertyChanged(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs) Handles _Controlador_Vendedor_2.PropertyChanged
+        If e.PropertyName = "Linha" Then _Linha_Banco_Dados.Ordem_Vendedor2 = Ordem_De(_Controlador_Vendedor_2.Linha)
+    End Sub
+
+    Private Shared Function Ordem_De(Funcionario As Funcionarios) As Integer
+        Return If(Funcionario Is Nothing, 0, Funcionario.Ordem)
+    End Function
+
     ''' <summary>First seller of the item (Linha_Banco_Dados.Ordem_Vendedor).</summary>
     Public ReadOnly Property Detalhe_Vendedor1 As Detalhes_Sub_Tabela(Of Funcionarios)
         Get
