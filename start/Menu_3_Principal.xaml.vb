@@ -87,6 +87,8 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Movimento, "NF-e: Inutilizar Numeração", "NFe_Inutilizacao", Function() New Tela_NFe_Inutilizacao(S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe))
         Entrada(Menu_Principal.Movimento, "NF-e: Situação do Serviço", "NFe_Consulta_Situacao_Servico", Function() New Tela_NFe_Consulta_Situacao_Servico(S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe))
         Entrada(Menu_Principal.Movimento, "NF-e: Endereços dos WebServices", "NFe_WebServices", Function() New Tela_NFe_Webservices(S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe))
+        Entrada(Menu_Principal.Movimento, "NF-e: Exportar XML", "NFe_Exportar_XML", Function() New Tela_NFe_Exportar_XML(S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe))
+        Entrada(Menu_Principal.Movimento, "NFC-e: Exportar XML", "NFCe_Exportar_XML", Function() New Tela_NFe_Exportar_XML(S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFCe))
         Entrada(Menu_Principal.Movimento, "Vendas Pendentes para Entrega Futura", "Saidas", Function() New Tela_Movimento_Prod_Serv_VEF_Visualizacao)
         Entrada(Menu_Principal.Movimento, "Saídas em Aberto", "Saidas", Function() New UC_Movimentos_Pendentes_Sair)
         Entrada(Menu_Principal.Movimento, "Saída Especial", "Saidas", Function() New TelaSaidaEspecial)

@@ -1632,7 +1632,7 @@ Public Class JaltaRioComboBox
         End Set
     End Property
 
-    Public Shared ReadOnly Tabela_OrigemProperty As DependencyProperty = DependencyProperty.Register("Tabela_Origem", GetType(Object), GetType(JaltaRioComboBox))
+    Public Shared ReadOnly Tabela_OrigemProperty As DependencyProperty = DependencyProperty.Register("Tabela_Origem", GetType(Object), GetType(JaltaRioComboBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioComboBox).ItemsSource = CType(e.NewValue, IEnumerable)))
     Public Property Tabela_Origem As Object
         Get
             Return CType(GetValue(Tabela_OrigemProperty), Object)
