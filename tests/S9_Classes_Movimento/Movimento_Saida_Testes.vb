@@ -33,4 +33,23 @@ Public Class Movimento_Saida_Testes
         Assert.Equal(20D, Destino.Linha.Preco_Final_Somado)
     End Sub
 
+    <Fact>
+    Public Sub Estoque_Soma_Os_Itens_Do_Produto_E_Conta_O_Ja_Efetivado()
+        Dim Item = Function(Ordem As Integer, Qtde As Decimal, Efetivado As Boolean)
+                       Dim Novo As New Movimento_Item_Saida With {.Quantidade = Qtde}
+                       Novo.Linha_Banco_Dados.Ordem_Prod_Serv = Ordem
+                       Novo.Linha_Banco_Dados.Codigo = "P" & Ordem
+                       Novo.Linha_Banco_Dados.Estoque_Efetivado = If(Efetivado, 1D, 0D)
+                       Return CType(Novo, Movimento_Item)
+                   End Function
+        Dim Estoque = Function(Ordem As Integer) 4D
+        Assert.Equal("", Movimento_Item_Estoque(Estoque, Item(1, 3D, False), Item(1, 1D, False)))
+        Assert.StartsWith("O produto P1 ", Movimento_Item_Estoque(Estoque, Item(1, 3D, False), Item(1, 2D, False)))
+        Assert.Equal("", Movimento_Item_Estoque(Estoque, Item(1, 3D, True), Item(1, 3D, False)))
+    End Sub
+
+    Private Shared Function Movimento_Item_Estoque(Estoque As Func(Of Integer, Decimal), ParamArray Itens() As Movimento_Item) As String
+        Return Classe_Movimento_Item.Mensagem_Sem_Estoque(Itens, Estoque)
+    End Function
+
 End Class

@@ -399,4 +399,35 @@ Public MustInherit Class Classe_Movimento_Item
     End Sub
 #End Region
 
+#Region "Estoque"
+    ''' <summary>
+    ''' Refuses the movement when a product asks for more than the movement's branch has in stock
+    ''' (the items of one product summed; what the movement itself already effected still counts as
+    ''' in stock). Services and deleted items are left out.
+    ''' </summary>
+    Public Sub Validar_Estoque_Itens()
+        Dim Ordem_Filial = If(Controlador_Movimento Is Nothing OrElse Controlador_Movimento.Linha Is Nothing, 0, Controlador_Movimento.Linha.Ordem_Filial)
+        If Ordem_Filial = 0 AndAlso Ambiente.Filial_Atual.Instancia IsNot Nothing Then Ordem_Filial = CInt(Ambiente.Filial_Atual.Instancia.Ordem)
+        Dim Mensagem = Mensagem_Sem_Estoque(Lista_Produtos_Sem_Excluidos, Function(Ordem) Classe_ProdServ_Estoque.Quantidade_Em_Estoque(Ordem, Ordem_Filial))
+        If Mensagem <> "" Then Throw New Campo_Incorreto("Quantidade", Mensagem)
+    End Sub
+
+    ''' <summary>
+    ''' The refusal for the first product whose items ask for more than Estoque gives it (the stock
+    ''' of a product key) plus what the items already effected; "" when every product has enough.
+    ''' </summary>
+    Public Shared Function Mensagem_Sem_Estoque(Itens As IEnumerable(Of Movimento_Item), Estoque As Func(Of Integer, Decimal)) As String
+        For Each Produto In Itens.Where(Function(I) I.Linha_Banco_Dados.Ordem_Prod_Serv.HasValue).GroupBy(Function(I) I.Linha_Banco_Dados.Ordem_Prod_Serv.Value)
+            Dim Pedido = Produto.Sum(Function(I) I.Quantidade)
+            Dim Ja_Efetivado = Produto.Where(Function(I) I.Linha_Banco_Dados.Estoque_Efetivado <> 0).Sum(Function(I) I.Quantidade)
+            Dim Disponivel = Estoque(Produto.Key) + Ja_Efetivado
+            If Pedido > Disponivel Then
+                Dim Item = Produto.First().Linha_Banco_Dados
+                Return "O produto " & Item.Codigo & " - " & Item.Nome & " não tem estoque suficiente: há " & Disponivel.ToString("0.####") & " e foram lançados " & Pedido.ToString("0.####") & "."
+            End If
+        Next
+        Return ""
+    End Function
+#End Region
+
 End Class
