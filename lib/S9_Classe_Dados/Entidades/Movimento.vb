@@ -867,6 +867,17 @@ Public Class Movimento
         End Set
     End Property
 
+    Private _Ordem_Movimento_Referenciado As Integer?
+    ''' <summary>The movement this one refers to (the sale a simple exchange's return gives items back from).</summary>
+    Public Property Ordem_Movimento_Referenciado As Integer?
+        Get
+            Return _Ordem_Movimento_Referenciado
+        End Get
+        Set(value As Integer?)
+            SetProperty(_Ordem_Movimento_Referenciado, value)
+        End Set
+    End Property
+
     Private _Tipo_Operacao As String
     Public Property Tipo_Operacao As String
         Get

@@ -1055,6 +1055,14 @@ Public MustInherit Class Classe_Movimento
     End Function
 #End Region
 
+#Region "Lista"
+    ''' <summary>Empties the result of the last search (a search screen starts a new one).</summary>
+    Public Sub Limpa_Lista()
+        Dim Tipo = If(Lista Is Nothing, Nothing, Lista.GetType().GetGenericArguments().FirstOrDefault())
+        Inicia_Lista_Editavel(Tipo)
+    End Sub
+#End Region
+
 #Region "Log"
 
     ''' <summary>

@@ -86,6 +86,56 @@ Public Class Classe_Movimento_Saida_Tela_Saida
         Return (Itens.Sum(Function(I) I.Preco_Total_Com_Desconto), Itens.Sum(Function(I) I.Quantidade))
     End Function
 
+    ''' <summary>The sale items given back in this exchange (by the sale item's key), with the return item each became.</summary>
+    Private ReadOnly _Itens_Devolvidos As New Dictionary(Of Integer, Movimento_Item)
+
+    ''' <summary>
+    ''' Adds the items of a sale the customer gives back to the exchange: each comes in as an item of
+    ''' the return that refers to its sale (one return per sale, with the screen's entry operation of
+    ''' the exchange). An item already given back in this exchange is refused. Returns "" when every
+    ''' item came in, else the message to show.
+    ''' </summary>
+    Public Function Adicionar_Prod_Serv_Troca_Simplificada(Itens As IEnumerable(Of Movimento_Item_Saida)) As String
+        Dim Lista = Itens.Where(Function(I) Not I.Linha_Banco_Dados.Linha_Excluida).ToList()
+        If Lista.Count = 0 Then Return "Nenhum produto para devolver."
+        Dim Repetido = Lista.FirstOrDefault(Function(I) Ja_Devolvido(I.Linha_Banco_Dados.Ordem))
+        If Repetido IsNot Nothing Then
+            Return "O produto " & Repetido.Linha_Banco_Dados.Codigo & " - " & Repetido.Linha_Banco_Dados.Nome & " já foi devolvido nesta troca."
+        End If
+        For Each Da_Saida In Lista.GroupBy(Function(I) I.Linha_Banco_Dados.Ordem_Movimento)
+            Dim Entrada = Entrada_Da_Saida(Da_Saida.Key)
+            For Each Item In Da_Saida
+                Dim Devolvido = Entrada.Copia_Item(Item)
+                Entrada.Controlador_Itens.Lista_Adiciona_Linha(Devolvido)
+                If Item.Linha_Banco_Dados.Ordem <> 0 Then _Itens_Devolvidos(Item.Linha_Banco_Dados.Ordem) = Devolvido
+            Next
+        Next
+        Calcular_Valor_Produtos_Trocados()
+        Envia_Propriedade_Alterada("Lista_Prod_Serv_Devolvidos")
+        Envia_Propriedade_Alterada("Maximo_Casas_Decimais_Produtos_Trocados")
+        Return ""
+    End Function
+
+    ''' <summary>Whether the sale item of the key was given back in this exchange (and not removed from it since).</summary>
+    Private Function Ja_Devolvido(Ordem_Item As Integer) As Boolean
+        Dim Devolvido As Movimento_Item = Nothing
+        Return Ordem_Item <> 0 AndAlso _Itens_Devolvidos.TryGetValue(Ordem_Item, Devolvido) AndAlso Not Devolvido.Linha_Banco_Dados.Linha_Excluida
+    End Function
+
+    ''' <summary>The return of the exchange that refers to the sale of the key, started when there is none yet.</summary>
+    Private Function Entrada_Da_Saida(Ordem_Saida As Integer) As Classe_Entrada_Tela_Troca_Simplificada
+        Dim Entrada = _Controladores_Entrada.FirstOrDefault(Function(C) C.Linha IsNot Nothing AndAlso C.Linha.Ordem_Movimento_Referenciado.GetValueOrDefault() = Ordem_Saida)
+        If Entrada IsNot Nothing Then Return Entrada
+        Entrada = New Classe_Entrada_Tela_Troca_Simplificada
+        Entrada.Nova_Linha()
+        Entrada.Linha.Ordem_Movimento_Referenciado = Ordem_Saida
+        If Linha IsNot Nothing Then Entrada.Linha.Ordem_Cli_For = Linha.Ordem_Cli_For
+        Dim Operacao = Configuracoes_Movimento.OPERACAO_ENTRADA_TROCA_SIMPLIFICADA
+        If Operacao <> 0 Then Entrada.Controlador_Operacoes.Acha1_Movimento_Ordem(Operacao)
+        _Controladores_Entrada.Add(Entrada)
+        Return Entrada
+    End Function
+
 #End Region
 
     Public Overrides ReadOnly Property Entrada_Saida_Enum As Tipos_Operacao
