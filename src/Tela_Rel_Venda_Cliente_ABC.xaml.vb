@@ -166,9 +166,13 @@ Public Class Tela_Rel_Venda_Cliente_ABC
                                           CallBack_Opcional_Retorno:=Sub() Me.MoveFocus(New TraversalRequest(FocusNavigationDirection.Next))
                                             )
         Else
-            Dim Tela_Espera = New Espera_Circular
+            Tela_Espera = New Espera_Circular
             Modulo_Animacoes.Exibir_Tela(Tela_Espera, Me.Tela_Raiz, Tela_Em_Si, Aguarde_Carregar_Dados:=True, CallBack_Carregar_Dados:=New Animacoes.Opacidade_CallBack(Sub() Fechar_Tela_Espera()))
         End If
+    End Sub
+    ''' <summary>The report has been read and opened: the wait screen goes.</summary>
+    Private Sub Fechar_Tela_Espera()
+        Ocultar_Tela(Tela_Espera, 300, 0, True, Nothing, False, Nothing)
     End Sub
     ''' <summary>
     ''' WPF can raise Loaded more than once for the same screen, for example when it is docked
