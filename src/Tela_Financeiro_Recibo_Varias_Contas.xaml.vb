@@ -167,7 +167,7 @@ Public Class Tela_Financeiro_Recibo_Varias_Contas
 
 #Region "Componentes Coloridos"
 
-    Private Sub Cliente_Busca_Clicou_Lupa(sender As Object, e As Clicou_LupaEventArgs) Handles Cliente_Busca.Clicou_Lupa
+    Private Sub Cliente_Busca_Clicou_Lupa(sender As Object, e As RoutedEventArgs) Handles Cliente_Busca.Clicou_Lupa
         ' The search popup is built once and reused. The filter, page size and minimum sizes below
         ' are applied only on the first click. Later openings keep whatever filter state the popup
         ' was left in.
@@ -253,7 +253,7 @@ Public Class Tela_Financeiro_Recibo_Varias_Contas
     ''' Branch search is delegated to Detalhe_Filial.Selecionar and, unlike the client search, does
     ''' not resize this screen.
     ''' </summary>
-    Private Sub Filial_Busca_Clicou_Lupa(sender As Object, e As Clicou_LupaEventArgs) Handles Filial_Busca.Clicou_Lupa
+    Private Sub Filial_Busca_Clicou_Lupa(sender As Object, e As RoutedEventArgs) Handles Filial_Busca.Clicou_Lupa
         With Controlador.Detalhe_Filial
             .Selecionar(Tela_Raiz, Tela_Em_Si, "Filiais - Busca", Me.Cliente_Busca, Nothing, Me.Filial_Busca.Text, Nothing, Nothing, Nothing, "", New String() {"Nome", "Código"}, Nothing, New Thickness, Filial_Busca, False, False, Ambiente.Estilo_Borda_Fundo_Modulos.Financeiro, Nothing, 0, True, True, True, "")
         End With

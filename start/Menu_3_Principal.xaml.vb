@@ -92,6 +92,7 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Movimento, "Vendas Pendentes para Entrega Futura", "Saidas", Function() New Tela_Movimento_Prod_Serv_VEF_Visualizacao)
         Entrada(Menu_Principal.Movimento, "Saídas em Aberto", "Saidas", Function() New UC_Movimentos_Pendentes_Sair)
         Entrada(Menu_Principal.Movimento, "Saída Especial", "Saidas", Function() New TelaSaidaEspecial)
+        Entrada(Menu_Principal.Movimento, "Recibo de Várias Contas", "Recibo_Varias_Contas", Function() New Tela_Financeiro_Recibo_Varias_Contas)
         Entrada(Menu_Principal.Movimento, "Ordem de Serviço: Configurações Gerais", "Configuracoes_Gerais_OS", Function() If(Ambiente.Fiscal.Geral.Executando_Fiscal, New Tela_Movimento_Ordem_Servico_Configuracoes_Gerais_Fiscal, New Tela_Movimento_Ordem_Servico_Configuracoes_Gerais))
         Entrada(Menu_Principal.Escritorio, "Documentos - Busca", "Documentos", Function() New Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.View_Documentos, S9_Classe_Dados.View_Documentos, S9_Classes.Classe_Documentos, DocumentRegistrationScreen)("Documentos - Busca", {"Busca_Simples"}, "", "Estilo_Borda_Externa_Escritorio", "Titulo", New Tela_Documento_Cadastro_Busca_Filtro, Nothing, Nothing, False, False, Nothing, "", "Últimos Acessados", Nothing, True, Nothing, False, Ambiente.Versao_Shop.Normal))
         Entrada(Menu_Principal.Escritorio, "Configuração de Impressoras", "Configuracao_Impressoras", Function() New Tela_Configuracao_Impressoras)
