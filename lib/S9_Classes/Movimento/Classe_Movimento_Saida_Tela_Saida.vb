@@ -1,3 +1,6 @@
+Imports S9_Classe_Dados
+Imports S9_Excecao.Excecoes.Validacao
+Imports System.Threading.Tasks
 Imports S9_Ambiente.Enumerador
 Imports S9_Ambiente.Enumerador.Movimento.Telas
 
@@ -136,6 +139,36 @@ Public Class Classe_Movimento_Saida_Tela_Saida
         Return Entrada
     End Function
 
+#End Region
+
+#Region "Mudar operação"
+    ''' <summary>What changing a sale's operation by copy gave: the movement, the items left out with why, the new service order's number (0: none).</summary>
+    Public Class Retorno_Copia_Saida
+        Public Property Movimento As Movimento
+        Public Property Lista_Itens_Nao_Adicionados As New Dictionary(Of Movimento_Item, Exception)
+        Public Property Sequencia_Nova_OS As Integer
+    End Class
+
+    ''' <summary>
+    ''' Changes the sale's operation to the one given (the employee must be allowed to use it),
+    ''' carrying over the items that still pass their validation under it; the others are taken out
+    ''' of the sale and returned with the reason, and the sale is totalled again.
+    ''' </summary>
+    Public Function Mudar_Operacao(Operacao As Operacoes) As Task(Of Retorno_Copia_Saida)
+        Verificar_Operacao_Liberada_Funcionario(Operacao.Ordem)
+        If Not Controlador_Operacoes.Acha1_Movimento_Ordem(Operacao.Ordem) Then
+            Throw New Campo_Incorreto("Operação", "A operação '" & Operacao.Nome & "' não é uma operação de " & Entrada_Saida_Minusculo & ".")
+        End If
+        Dim Retorno As New Retorno_Copia_Saida With {.Movimento = Linha}
+        For Each Recusado In Controlador_Itens.Validar_Itens()
+            Controlador_Itens.Marca_Linha_Excluida(Recusado.Key)
+            Retorno.Lista_Itens_Nao_Adicionados.Add(Recusado.Key, Recusado.Value)
+        Next
+        Calcula_Campos_Totalizadores(Nothing)
+        Trocou_Operacao = True
+        Movimento_Alterado = True
+        Return Task.FromResult(Retorno)
+    End Function
 #End Region
 
     Public Overrides ReadOnly Property Entrada_Saida_Enum As Tipos_Operacao
