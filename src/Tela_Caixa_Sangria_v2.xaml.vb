@@ -63,6 +63,7 @@ Partial Public Class Tela_Caixa_Sangria_v2
     Private Sub Escolher_Caixa()
 
         Dim Tela_Escolher_Caixa As New UcSangriaInformarCaixa
+        _Tela_Escolher_Caixa = Tela_Escolher_Caixa
 
         ' Preselects the till passed in by the caller; zero means none was given.
         Tela_Escolher_Caixa.Detalhe_Caixa.Valor_Salvar = _Ordem_Caixa
@@ -132,6 +133,19 @@ Partial Public Class Tela_Caixa_Sangria_v2
         ' Cancelling the till picker closes the whole screen, since there is no till to work on.
         AddHandler Tela_Escolher_Caixa.Cancelou, Sub() Fechar(False)
 
+    End Sub
+
+    Private _Tela_Escolher_Caixa As UcSangriaInformarCaixa
+
+    ''' <summary>
+    ''' The till chosen in the picker: what it holds is read for its withdrawal, the picker closes and the value to
+    ''' take is next.
+    ''' </summary>
+    Private Sub Tela_Filial_Caixa_Escolher_Confirmou()
+        _Ordem_Caixa = CInt(_Tela_Escolher_Caixa.Detalhe_Caixa.Valor_Salvar)
+        Controlador = New Classe_Sangria_Caixa_v2(_Ordem_Caixa)
+        DataContext = Controlador
+        Ocultar_Tela(_Tela_Escolher_Caixa, 300, 0, True, Sub() Adic_Ret_Valor.Focus(), False, Nothing)
     End Sub
 #End Region
 #Region "Carregar"
