@@ -157,4 +157,12 @@ Public Class Movimento_Documentos_Fiscais
         End Set
     End Property
 
+    ''' <summary>The fiscal model of the document (Modelo with Descricao_Modelo_Fiscal).</summary>
+    <System.ComponentModel.DataAnnotations.Schema.NotMapped>
+    Public ReadOnly Property Movimento_Documento_Fiscal_Modelo As Modelo_Documento_Fiscal
+        Get
+            Return New Modelo_Documento_Fiscal(Modelo, Descricao_Modelo_Fiscal)
+        End Get
+    End Property
+
 End Class

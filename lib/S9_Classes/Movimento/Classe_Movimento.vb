@@ -1063,6 +1063,17 @@ Public MustInherit Class Classe_Movimento
     End Sub
 #End Region
 
+#Region "Documentos fiscais"
+    ''' <summary>Whether a fiscal coupon (ECF) was printed for the written movement.</summary>
+    Public ReadOnly Property Linha_Tem_Cupom As Boolean
+        Get
+            If Linha Is Nothing OrElse Linha.Ordem = 0 Then Return False
+            Controlador_Documentos_Fiscais.Pesquisar(Linha.Ordem)
+            Return Controlador_Documentos_Fiscais.Tem_Documento(Classe_Movimento_Documentos_Fiscais.Modelo_Cupom_Fiscal)
+        End Get
+    End Property
+#End Region
+
 #Region "Log"
 
     ''' <summary>

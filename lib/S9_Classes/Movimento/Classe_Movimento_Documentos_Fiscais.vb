@@ -25,6 +25,9 @@ Public Class Classe_Movimento_Documentos_Fiscais
     ''' <summary>The model of the consumer sale note filled by hand (model 02).</summary>
     Public Const Modelo_Nota_Consumidor As String = "02"
 
+    ''' <summary>The model of the fiscal coupon printed by the fiscal printer (ECF).</summary>
+    Public Const Modelo_Cupom_Fiscal As String = "2D"
+
     ''' <summary>The consumer sale note of the movement, being filled by the screen (Inicializa_Nota_Consumidor).</summary>
     Public Property Nota_Consumidor As Movimento_Documentos_Fiscais
 
