@@ -33,6 +33,8 @@ Public MustInherit Class Classe_Movimento
 
     Public Event Gravacao_Concluida(Erro As Exception)
     Public Event Concluiu_Acha1_Operacao()
+    ''' <summary>The operation changed, so whether its notes are called attention to may have too (Controlador_Operacoes.Exibir_Detalhes).</summary>
+    Public Event Exibir_Detalhe_Operacao_Mudou()
     Public Event Concluiu_Acha1_Cli_For()
     Public Event Configuracoes_Carregadas()
     Public Event Serie_Linha_Ocorreu_Erro(ex As Exception)
@@ -726,6 +728,12 @@ Public MustInherit Class Classe_Movimento
         RaiseEvent Lote_Linha_Ocorreu_Erro(ex)
     End Sub
 
+    ''' <summary>Tells the screen the movement's operation changed (Concluiu_Acha1_Operacao, Exibir_Detalhe_Operacao_Mudou).</summary>
+    Protected Sub Avisar_Operacao_Trocada()
+        RaiseEvent Concluiu_Acha1_Operacao()
+        RaiseEvent Exibir_Detalhe_Operacao_Mudou()
+    End Sub
+
     Protected Sub Avisar_Configuracoes_Carregadas()
         RaiseEvent Configuracoes_Carregadas()
     End Sub
@@ -862,7 +870,7 @@ Public MustInherit Class Classe_Movimento
             Throw New S9_Excecao.Excecoes.Movimento.Troca_Operacao_Falhou(Erros_Troca_Operacao(Erros))
         End If
         Movimento_Alterado = True
-        RaiseEvent Concluiu_Acha1_Operacao()
+        Avisar_Operacao_Trocada()
     End Sub
 
     ''' <summary>The items an operation swap refused, each with the message of its validation.</summary>

@@ -167,6 +167,7 @@ Public Class Classe_Movimento_Saida_Tela_Saida
         Calcula_Campos_Totalizadores(Nothing)
         Trocou_Operacao = True
         Movimento_Alterado = True
+        Avisar_Operacao_Trocada()
         Return Task.FromResult(Retorno)
     End Function
 #End Region

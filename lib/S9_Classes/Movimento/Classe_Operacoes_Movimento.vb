@@ -49,4 +49,11 @@ Public Class Classe_Operacoes_Movimento
         Return Acha1(Function(O) O.Codigo = Codigo_Operacao AndAlso O.Entrada_Saida = Codigo AndAlso Tipos.Contains(O.Tipo), Nothing, False)
     End Function
 
+    ''' <summary>Whether the operation has notes (Observacoes) the movement screens call attention to.</summary>
+    Public ReadOnly Property Exibir_Detalhes As Boolean
+        Get
+            Return Linha IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(Linha.Observacoes)
+        End Get
+    End Property
+
 End Class
