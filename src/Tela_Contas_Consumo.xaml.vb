@@ -297,7 +297,7 @@ Public Class ConsumptionItemsScreen
         End With
         AddHandler _Pesquisa_Fornecedor.Alterou_Template, Sub(send, Nome_Template) _Pesquisa_Fornecedor.Controlador.Pesquisar_Fotos = (Nome_Template = "Busca_Completa_CliFor")
         _Pesquisa_Fornecedor.Controlador.Pesquisar_Fotos = (_Pesquisa_Fornecedor.Layout_Inicial = "Busca_Completa_CliFor")
-        _Pesquisa_Fornecedor.Abrir_Selecao(Tela_Raiz, Tela_Em_Si, Situacao_Documento, Fornecedor_Busca.Text, elemento_Focar:=Fornecedor_Busca)
+        _Pesquisa_Fornecedor.Abrir_Selecao(Tela_Raiz, Tela_Em_Si, Situacao_Documento, Fornecedor_Busca.Text, Retorno_Foco_Cancelamento:=Fornecedor_Busca)
     End Sub
 
 #End Region
