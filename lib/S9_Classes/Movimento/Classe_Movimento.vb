@@ -190,6 +190,16 @@ Public MustInherit Class Classe_Movimento
         End Get
     End Property
 
+    Private _Controlador_Conhecimentos_Frete As Classe_Movimento_Documentos_Fiscais_Conhecimento_Frete
+
+    ''' <summary>The freight bills of the movement's goods.</summary>
+    Public ReadOnly Property Controlador_Conhecimentos_Frete As Classe_Movimento_Documentos_Fiscais_Conhecimento_Frete
+        Get
+            If _Controlador_Conhecimentos_Frete Is Nothing Then _Controlador_Conhecimentos_Frete = New Classe_Movimento_Documentos_Fiscais_Conhecimento_Frete
+            Return _Controlador_Conhecimentos_Frete
+        End Get
+    End Property
+
     Private _Controlador_Dados_NFSe As Classe_Movimento_Dados_NFSe
 
     ''' <summary>The NFS-e data of the movement, read on first use.</summary>
