@@ -126,6 +126,8 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Saldos dos Caixas", "Relatorio_Saldos_Caixas", Function() New Tela_Rel_Saldo_Caixas)
         Entrada(SubMenu_Relatorios, "Aniversariantes", "Relatorio_Cli_For_Aniversario", Function() New Tela_Rel_Cli_For_Aniversario)
         Entrada(SubMenu_Relatorios, "Análise de Validade de Crédito", "Relatorio_Analise_Validade_Credito", Function() New Tela_Rel_Cli_For_Analise_Validade_Credito)
+        Entrada(SubMenu_Relatorios, "Fretes de Transportadoras", "Relatorio_Frete", Function() New Tela_Rel_Frete)
+        Entrada(SubMenu_Relatorios, "Fretes Próprios", "Relatorio_Frete_Proprio", Function() New Tela_Rel_Frete_Proprio)
         Entrada(SubMenu_Relatorios, "Vendas por Tipo de Recebimento", "Relatorio_Vendas_Tipo_Recebimento", Function() New Tela_Rel_Vendas_Tipo_Recebimento)
         Entrada(SubMenu_Relatorios, "CF-e Emitidos (SAT)", "Relatorio_SAT_CFe_Emitidos", Function() New Tela_Relatorio_SAT_CFe_Emitidos)
         Entrada(SubMenu_Relatorios, "Comparativo de Vendas entre Filiais", "Relatorio_Comparativo_Vendas", Function() New Tela_Rel_Comparativo_Vendas)
