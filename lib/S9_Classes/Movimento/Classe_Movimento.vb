@@ -1092,6 +1092,13 @@ Public MustInherit Class Classe_Movimento
     End Property
 #End Region
 
+#Region "Selecionar"
+    ''' <summary>Reads the movement of the key again from the database, with its items (the screen reloads it after a change made by another routine).</summary>
+    Public Function Selecionar(Ordem As Integer) As Boolean
+        Return Acha1(CLng(Ordem), CType(Nothing, String()), True)
+    End Function
+#End Region
+
 #Region "Log"
 
     ''' <summary>
