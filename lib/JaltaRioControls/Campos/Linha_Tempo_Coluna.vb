@@ -1,5 +1,5 @@
 Public Class Linha_Tempo_Coluna
-    Inherits ContentControl
+    Inherits ItemsControl
 
     #Region "Propriedades das telas"
     ' Valores que as telas definem no XAML; os estilos e modelos do controle os leem.
