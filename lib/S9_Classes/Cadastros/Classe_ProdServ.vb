@@ -711,4 +711,31 @@ Public Class Classe_ProdServ
     End Property
 #End Region
 
+#Region "Faixas de quantidade"
+    Private _Controlador_Precos_Faixa_Qtde As Classe_ProdServ_Precos_Faixa_Qtde
+
+    ''' <summary>The prices by quantity range of the current product (the quantity range tab).</summary>
+    Public ReadOnly Property Controlador_Precos_Faixa_Qtde As Classe_ProdServ_Precos_Faixa_Qtde
+        Get
+            Dim Ordem = If(Linha Is Nothing, 0, Linha.Ordem)
+            If _Controlador_Precos_Faixa_Qtde Is Nothing OrElse _Controlador_Precos_Faixa_Qtde.Ordem_Prod_Serv <> Ordem Then _Controlador_Precos_Faixa_Qtde = New Classe_ProdServ_Precos_Faixa_Qtde(Ordem)
+            Return _Controlador_Precos_Faixa_Qtde
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The unit price of the current product for a quantity sold, from its quantity ranges; a product with no range
+    ''' keeps the price of its first price table.
+    ''' </summary>
+    Public Function Busca_Um_Preco_Faixa_Qtde(Quantidade As Decimal) As Decimal
+        Dim Ordem = If(Linha Is Nothing, 0, Linha.Ordem)
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Faixas = Contexto.Set(Of Prod_Serv_Preco_Faixa_Qtde)().AsNoTracking().Where(Function(F) F.Ordem_Prod_Serv = Ordem).ToList()
+            Dim Preco = Classe_ProdServ_Precos_Faixa_Qtde.Preco_Da_Quantidade(Faixas, Quantidade)
+            If Preco.HasValue Then Return Preco.Value
+            Return Contexto.Set(Of Prod_Serv_Precos)().Where(Function(P) P.Ordem_Prod_Serv = Ordem).OrderBy(Function(P) P.Ordem_Tabela_Preco).Select(Function(P) P.Preco).FirstOrDefault()
+        End Using
+    End Function
+#End Region
+
 End Class

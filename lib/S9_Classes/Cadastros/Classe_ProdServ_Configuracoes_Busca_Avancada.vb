@@ -88,6 +88,36 @@ Public Class Classe_ProdServ_Configuracoes_Busca_Avancada
         End Set
     End Property
 
+    ''' <summary>Whether the search opens again on the text and page of the last search of the product field.</summary>
+    Public Property MANTEM_BUSCA_CONSULTA_PRODUTO As Boolean
+        Get
+            Return CBool(Valor("MANTEM_BUSCA_CONSULTA_PRODUTO", False))
+        End Get
+        Set(value As Boolean)
+            Alterar("MANTEM_BUSCA_CONSULTA_PRODUTO", value)
+        End Set
+    End Property
+
+    ''' <summary>The title of the first price column (the name of its price table).</summary>
+    Public Property PRECO1_TITULO As String
+        Get
+            Return CStr(Valor("PRECO1_TITULO", ""))
+        End Get
+        Set(value As String)
+            Alterar("PRECO1_TITULO", If(value, ""))
+        End Set
+    End Property
+
+    ''' <summary>The title of the featured price (the name of its price table).</summary>
+    Public Property PRECO_DESTAQUE_TITULO As String
+        Get
+            Return CStr(Valor("PRECO_DESTAQUE_TITULO", ""))
+        End Get
+        Set(value As String)
+            Alterar("PRECO_DESTAQUE_TITULO", If(value, ""))
+        End Set
+    End Property
+
     ''' <summary>The branch whose stock the search shows (0: the current one).</summary>
     Public ReadOnly Property Ordem_Filial_Estoque As Integer
         Get
