@@ -62,9 +62,27 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2
 
         Dim Tipo = If(Permite_Apenas_Cheques_A_Vista, Tipos_Conta.Cheque_A_Vista, Tipo_Conta)
         If Tipo_RecPag = Pagar_Receber.Receber Then Verificar_Permissoes(Tipo)
+        Completar_Cheques(Gerar_Parcelas(Tipo))
+    End Sub
+
+    ''' <summary>
+    ''' Adds the cheques of Valor divided by the payment plan of the price table (Ordem_Tabela_Preco), numbered from
+    ''' Codigo_Cheque on. Raises Campo_Obrigatorio_Branco for a missing value, bank or number, Campo_Incorreto when
+    ''' the table has no plan.
+    ''' </summary>
+    Public Sub Dividir_Pela_Tabela_Preco()
+        If Valor <= 0 Then Throw New Campo_Obrigatorio_Branco("Valor")
+        If Detalhe_Banco.Valor_Salvar Is Nothing OrElse Val(Detalhe_Banco.Valor_Salvar) = 0 Then Throw New Campo_Obrigatorio_Branco("Banco")
+        If String.IsNullOrWhiteSpace(Codigo_Cheque) Then Throw New Campo_Obrigatorio_Branco("Número do Cheque")
+        If Tipo_RecPag = Pagar_Receber.Receber Then Verificar_Permissoes(Tipo_Conta)
+        Completar_Cheques(Dividir_Pelo_Plano(Plano_Tabela(Ordem_Tabela_Preco), Tipo_Conta))
+    End Sub
+
+    ''' <summary>Gives the cheques added the bank, branch, account and customer typed, numbered from Codigo_Cheque on.</summary>
+    Private Sub Completar_Cheques(Cheques As IEnumerable(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2))
         Dim Numero As Long = CLng(Val(Codigo_Cheque))
         Dim Digitos = Codigo_Cheque.Trim().Length
-        For Each Cheque In Gerar_Parcelas(Tipo)
+        For Each Cheque In Cheques
             Cheque.Ordem_Banco = CInt(Val(Detalhe_Banco.Valor_Salvar))
             Cheque.Agencia = Agencia_Cheque
             Cheque.Conta = Conta_Cheque

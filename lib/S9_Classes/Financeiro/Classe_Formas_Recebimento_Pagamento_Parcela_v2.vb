@@ -206,6 +206,66 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_v2
         Return Geradas
     End Function
 
+    ''' <summary>The price table whose payment plan the value may be divided by (Dividir_Pela_Tabela_Preco).</summary>
+    Public Property Ordem_Tabela_Preco As Integer
+
+    ''' <summary>The payment plan of the price table Ordem_Tabela: its installments in order.</summary>
+    Public Shared Function Plano_Tabela(Ordem_Tabela As Integer) As List(Of View_Configuracoes_Tabelas_Divisao)
+        Using Contexto As New S9DbContext(S9DbContext.Conexao)
+            Return Contexto.Set(Of View_Configuracoes_Tabelas_Divisao)().Where(Function(D) D.Ordem_Configuracao_Tabela = Ordem_Tabela).
+                OrderBy(Function(D) D.Numero_Parcela).ToList()
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Divides Valor by a price table's payment plan into installments of the account kind Tipo and adds them to
+    ''' Lista_Formas_Contas: each takes its share of the plan's total, rounded to the cent, the last one what is left;
+    ''' each is due its interval (days "D" or months "M") after the one before, the first counted from Data_Inicial
+    ''' (today when empty); a fixed due one ("V") falls on the date of the one before. Raises Campo_Incorreto when the
+    ''' table has no plan. Returns the installments added.
+    ''' </summary>
+    Public Function Dividir_Pelo_Plano(Plano As IEnumerable(Of View_Configuracoes_Tabelas_Divisao), Tipo As System.Enum) As List(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)
+        Dim Parcelas = Plano.OrderBy(Function(P) P.Numero_Parcela).ToList()
+        Dim Total_Plano = Parcelas.Sum(Function(P) P.Percentual_Sobre_Total)
+        If Parcelas.Count = 0 OrElse Total_Plano <= 0 Then Throw New Campo_Incorreto("Tabela de Preço", "A tabela de preço não tem plano de pagamento.")
+        Dim Data = If(Data_Inicial, Date.Today).Date
+        Dim Restante = Valor
+        Dim Geradas As New List(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)
+        For Indice = 0 To Parcelas.Count - 1
+            Dim Parcela = Parcelas(Indice)
+            Select Case If(Parcela.Tipo_Intervalo, "").Trim().ToUpperInvariant()
+                Case "M" : Data = Data.AddMonths(Parcela.Qtde_Intervalo)
+                Case "D" : Data = Data.AddDays(Parcela.Qtde_Intervalo)
+            End Select
+            Dim Valor_Parcela = If(Indice = Parcelas.Count - 1, Restante, Math.Round(Valor * Parcela.Percentual_Sobre_Total / Total_Plano, 2))
+            Restante -= Valor_Parcela
+            Geradas.Add(New Financeiro_Formas_Recebimento_Pagamento_Contas_v2 With {
+                .Tipo = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipo),
+                .Numero_Parcela = Indice + 1,
+                .Quantidade_Parcelas = Parcelas.Count,
+                .Data_Vencimento = Data,
+                .Valor = Valor_Parcela})
+        Next
+        For Each Parcela In Geradas
+            Lista_Formas_Contas.Add(Parcela)
+        Next
+        Envia_Propriedade_Alterada("Total")
+        Return Geradas
+    End Function
+
+    ''' <summary>
+    ''' Adds the installments of a receivable divided by the payment plan of the price table Ordem_Tabela (of the
+    ''' kind Tipo_Parcelamento, on the bank account chosen, forecast when Conta_Prevista).
+    ''' </summary>
+    Public Sub Adicionar_Divisao_Tabela(Ordem_Tabela As Integer)
+        If Tipo_RecPag = Pagar_Receber.Receber Then Verificar_Permissoes(Tipo_Parcelamento)
+        For Each Parcela In Dividir_Pelo_Plano(Plano_Tabela(Ordem_Tabela), Tipo_Parcelamento)
+            Parcela.Conta_Prevista = Conta_Prevista
+            Parcela.Ordem_Conta_Bancaria = CInt(Val(If(Detalhe_Conta_Bancaria.Valor_Salvar, 0)))
+        Next
+        Limpar_Propriedades()
+    End Sub
+
     ''' <summary>Takes the installments given out of Lista_Formas_Contas.</summary>
     Public Sub Remover_Contas(Parcelas As IEnumerable(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2))
         For Each Parcela In Parcelas.ToList()

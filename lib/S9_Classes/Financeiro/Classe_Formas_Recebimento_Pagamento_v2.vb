@@ -128,6 +128,14 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     Public Property Gerando_Devolucao As Boolean
     ''' <summary>The price table of the movement's items, when they all have one (installments may be divided by it).</summary>
     Public Property Ordem_Tabela_Preco As Integer
+        Get
+            Return Controlador_Cheques.Ordem_Tabela_Preco
+        End Get
+        Set(value As Integer)
+            Controlador_Cheques.Ordem_Tabela_Preco = value
+            Controlador_Parcelamento.Ordem_Tabela_Preco = value
+        End Set
+    End Property
     ''' <summary>The items of the movement settled, and the tax substitution ICMS and accessory expenses of its exit.</summary>
     Public Property Lista_Itens_Movimento As List(Of View_Movimento_Prod_Serv)
     Public Property ICMS_Substituicao_Referente_Saida As Decimal
