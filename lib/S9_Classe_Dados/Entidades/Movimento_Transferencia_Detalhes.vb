@@ -36,4 +36,37 @@ Public Class Movimento_Transferencia_Detalhes
         End Set
     End Property
 
+    Private _Descricao As String
+    ''' <summary>The description of the transfer.</summary>
+    Public Property Descricao As String
+        Get
+            Return _Descricao
+        End Get
+        Set(value As String)
+            SetProperty(_Descricao, value)
+        End Set
+    End Property
+
+    Private _Situacao As String
+    ''' <summary>The situation of the transfer (pending or effected).</summary>
+    Public Property Situacao As String
+        Get
+            Return _Situacao
+        End Get
+        Set(value As String)
+            SetProperty(_Situacao, value)
+        End Set
+    End Property
+
+    Private _Data As Date?
+    ''' <summary>The day the transfer was effected.</summary>
+    Public Property Data As Date?
+        Get
+            Return _Data
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data, value)
+        End Set
+    End Property
+
 End Class

@@ -146,4 +146,15 @@ Public Class Movimento_Transferencias
         End Set
     End Property
 
+    Private _Ordem_Usuario_Confirmou As Integer
+    ''' <summary>The employee who effected the transfer.</summary>
+    Public Property Ordem_Usuario_Confirmou As Integer
+        Get
+            Return _Ordem_Usuario_Confirmou
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Usuario_Confirmou, value)
+        End Set
+    End Property
+
 End Class

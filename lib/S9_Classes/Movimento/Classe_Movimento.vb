@@ -348,6 +348,13 @@ Public MustInherit Class Classe_Movimento
         MyBase.Pesquisar()
     End Sub
 
+    ''' <summary>The text of the last Pesquisar.</summary>
+    Protected ReadOnly Property Texto_Pesquisa As String
+        Get
+            Return _Texto_Pesquisa
+        End Get
+    End Property
+
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
         Dim Tipo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Entrada_Saida_Enum))
         Dim Consulta = Contexto_Pesquisa.Set(Of View_Movimento_Pesquisa)().Where(Function(M) M.Tipo_Operacao = Tipo)

@@ -220,6 +220,7 @@ Public Class Classe_Saida_Tela_Transferencia
             .Linha.Ordem_Movimento = CInt(Linha.Ordem)
             .Linha.Situacao = Classe_Movimento_Transferencias.Codigo(Situacao_Transferencia.Efetivada)
             .Linha.Data_Transferencia = Date.Today
+            .Linha.Ordem_Usuario_Confirmou = If(Ambiente.Usuario_Atual.Instancia Is Nothing, 0, CInt(Ambiente.Usuario_Atual.Instancia.Ordem))
             .Gravar_Linha()
         End With
         Return True
@@ -258,5 +259,57 @@ Public Class Classe_Saida_Tela_Transferencia
         If _Controlador_Saida_Transferencia.Linha IsNot Nothing AndAlso Not _Controlador_Saida_Transferencia.Linha_Nova Then _Controlador_Saida_Transferencia.Apagar_Linha()
         MyBase.Apagar_Linha()
     End Sub
+
+    Private _Controlador_Filtro As Classe_Configuracoes_Filtros_Transferencia
+    Private _Controlador_Configuracao As Classe_Saida_Tela_Transferencia_Configuracoes
+
+    ''' <summary>The filters of the transfer search.</summary>
+    Public ReadOnly Property Controlador_Filtro As Classe_Configuracoes_Filtros_Transferencia
+        Get
+            If _Controlador_Filtro Is Nothing Then _Controlador_Filtro = New Classe_Configuracoes_Filtros_Transferencia
+            Return _Controlador_Filtro
+        End Get
+    End Property
+
+    ''' <summary>The settings of the transfers (operations, repeated products).</summary>
+    Public ReadOnly Property Controlador_Configuracao As Classe_Saida_Tela_Transferencia_Configuracoes
+        Get
+            If _Controlador_Configuracao Is Nothing Then _Controlador_Configuracao = New Classe_Saida_Tela_Transferencia_Configuracoes
+            Return _Controlador_Configuracao
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Puts the operations of the settings into the transfer being entered: the exit operation of
+    ''' the movement and the entry operation the receiving branch will use.
+    ''' </summary>
+    Public Sub Carrega_Valor_Configuracao()
+        Dim Ordem_Saida = Controlador_Configuracao.ORDEM_OPERACAO_SAIDA
+        If Ordem_Saida <> 0 Then
+            Using Contexto As New S9DbContext(S9DbContext.Conexao)
+                Dim Operacao = Contexto.Set(Of Operacoes)().FirstOrDefault(Function(O) O.Ordem = Ordem_Saida)
+                If Operacao IsNot Nothing Then
+                    Ordem_Operacao = Operacao.Ordem
+                    Codigo_Operacao = Operacao.Codigo
+                    Nome_Operacao = Operacao.Nome
+                End If
+            End Using
+        End If
+        If _Controlador_Saida_Transferencia.Linha IsNot Nothing AndAlso _Controlador_Saida_Transferencia.Pendente Then
+            _Controlador_Saida_Transferencia.Linha.Ordem_Operacao_Entrada = Controlador_Configuracao.ORDEM_OPERACAO_ENTRADA
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The transfer search: the transfers that meet Controlador_Filtro whose number or description
+    ''' holds the text searched, newest first, read as Movimento_Transferencia_Detalhes.
+    ''' </summary>
+    Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
+        Dim Consulta = Controlador_Filtro.Filtrar(Contexto_Pesquisa.Set(Of Movimento_Transferencias)())
+        Dim Texto = If(Texto_Pesquisa, "").Trim
+        If Texto <> "" Then Consulta = Consulta.Where(Function(T) T.Numero.Contains(Texto) OrElse T.Descricao.Contains(Texto))
+        Return Consulta.OrderByDescending(Function(T) T.Ordem).ToList().
+            Select(Function(T) New Movimento_Transferencia_Detalhes With {.Ordem = T.Ordem, .Numero = T.Numero, .Ordem_Movimento = T.Ordem_Movimento, .Descricao = T.Descricao, .Situacao = T.Situacao, .Data = T.Data_Transferencia}).AsQueryable()
+    End Function
 
 End Class
