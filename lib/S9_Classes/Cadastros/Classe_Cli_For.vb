@@ -397,6 +397,14 @@ Public Class Classe_Cli_For
         Controlador_Filtro = New Classe_Configuracoes_Filtros_Cli_For(Nome_Tela)
     End Sub
 
+    ''' <summary>
+    ''' Gives the search filters of its own, kept under Nome_Tela (the controller's screen when none is
+    ''' given): started from those the user stored with Carregar, else from the defaults.
+    ''' </summary>
+    Public Sub Criar_Controlador_Filtros(Carregar As Boolean, Optional Nome_Tela As String = Nothing)
+        Controlador_Filtro = New Classe_Configuracoes_Filtros_Cli_For(Carregar, If(Nome_Tela, _Nome_Tela))
+    End Sub
+
     ''' <summary>Searches the rows whose name, nickname, code or document holds the text, within the filters.</summary>
     Public Overloads Sub Pesquisar(Texto As String) Implements IClasse_Dados_Busca_Simples.Pesquisar
         _Texto_Pesquisa = If(Texto, "").Trim()

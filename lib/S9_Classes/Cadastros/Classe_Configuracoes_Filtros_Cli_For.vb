@@ -16,6 +16,14 @@ Public Class Classe_Configuracoes_Filtros_Cli_For
         MyBase.New(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID, Ambiente.Filial_Atual.Instancia.Ordem, Ambiente.Usuario_Atual.Instancia.Ordem, Nome_Tela, "", True)
     End Sub
 
+    ''' <summary>
+    ''' Carregar: the filters start from those the user stored for the search Nome_Tela; otherwise
+    ''' from the defaults, for this search only.
+    ''' </summary>
+    Public Sub New(Carregar As Boolean, Nome_Tela As String)
+        MyBase.New(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID, Ambiente.Filial_Atual.Instancia.Ordem, Ambiente.Usuario_Atual.Instancia.Ordem, Nome_Tela, "", Carregar)
+    End Sub
+
     Public Property Tipo_Cliente As Boolean
         Get
             Return Valor_Campo_Tipado("Tipo_Cliente", True)
