@@ -130,6 +130,25 @@ Public Class Tela_Financeiro_Minha_Lista_Busca_Cheques
 
 #Region "Construtores e Destruidores"
 
+    ''' <summary>
+    ''' The cheques search of the cash register (cheques on sight or pre-dated) and of a receipt (the customers'
+    ''' cheques): the list of the accounts controller given, with the cheque filters; Funcao_Valor_Somatoria sums the
+    ''' list (the accounts' total when not given).
+    ''' </summary>
+    Public Sub New(ByVal Controlador_Externo As Classe_Financeiro_Contas_v2, ByVal Tipo_Tela As Tipo_Tela_Busca_Cheque,
+                   Optional ByVal Funcao_Valor_Somatoria As Func(Of IFinanceiro_Contas, Decimal) = Nothing)
+        MyBase.New(Enumerador.Tela_Origem_Logs.Caixa_Movimento_v2,
+                   Controlador_Externo,
+                   If(Tipo_Tela = Tipo_Tela_Busca_Cheque.Cheque_A_Vista, "Retirar Cheques à Vista",
+                      If(Tipo_Tela = Tipo_Tela_Busca_Cheque.Cheque_Pre, "Retirar Cheques Pré-Datados", "Cheques de Clientes")),
+                   "Confirmar",
+                   "Minha_Lista_Busca_Cheques",
+                   If(Funcao_Valor_Somatoria, Function(F As IFinanceiro_Contas) F.Valor_Total),
+                   Function(F As IFinanceiro_Contas) F.Ordem,
+                   New ChequeFiltersControl With {.DataContext = Controlador_Externo})
+        _Tipo_Tela = Tipo_Tela
+        Inicializacao()
+    End Sub
 
 #End Region
 

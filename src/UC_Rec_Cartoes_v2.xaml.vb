@@ -90,16 +90,8 @@ Partial Public Class CardBlockedScreen
     ''' Tratar_Evento_Cartao_Bloqueado's Invoke returns at the first Await.
     ''' </summary>
     Private Async Sub Mostrar_Mensagem_Cartao_Bloqueado()
-        Dim Espera_Verificar_Dirty As New Espera_Circular
-
-        ' The warning is shown only after Verificar_Dirty completes.
-        Await Verificar_Dirty(_Container_Raiz, _Container_Desabilitar, Espera_Verificar_Dirty)
-
-        Dim Mensagem_Atencao As New Mensagem_Atencao
-        Mensagem_Atencao.Tag = 0
-
-        ' Focus returns to the client field once the warning closes.
-        Carrega_Mensagem_Atencao(Mensagem_Atencao, Sub() Retornar_Foco(TextBox_Cliente_Cabecalho))
+        ' The blocked-card warning of the screen's other piece, focus back on the card field.
+        Await Exibir_Dialogo_Confirmacao_Excluir()
 
     End Sub
 

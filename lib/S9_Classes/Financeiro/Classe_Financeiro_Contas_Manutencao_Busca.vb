@@ -66,6 +66,18 @@ Public Class Classe_Financeiro_Contas_Manutencao_Busca
         MyBase.Pesquisar()
     End Sub
 
+    ''' <summary>
+    ''' The search from its first page. Atualizar: read in a fresh context, so rows changed elsewhere show their stored
+    ''' values; Acrescentar: the rows found are added to those already in Lista.
+    ''' </summary>
+    Public Overloads Sub Pesquisar(Atualizar As Boolean, Acrescentar As Boolean) Implements IControlador_Financeiro_Busca.Pesquisar
+        If Atualizar Then
+            If Contexto_Lista IsNot Contexto_Linha Then Contexto_Lista.Dispose()
+            Contexto_Lista = Nothing
+        End If
+        Executa_Pesquisa(Monta_Query_Pro(Contexto_Lista), 1, Acrescentar:=Acrescentar)
+    End Sub
+
     Public Sub Adicionar_Handler_Pesquisa_Concluida(Acao As Action) Implements IControlador_Financeiro_Busca.Adicionar_Handler_Pesquisa_Concluida
         _Acoes_Concluida.Add(Acao)
     End Sub

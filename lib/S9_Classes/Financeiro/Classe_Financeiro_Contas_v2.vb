@@ -147,6 +147,18 @@ Public Class Classe_Financeiro_Contas_v2
     End Sub
 
     ''' <summary>
+    ''' The search from its first page. Atualizar: read in a fresh context, so rows changed elsewhere show their stored
+    ''' values; Acrescentar: the rows found are added to those already in Lista.
+    ''' </summary>
+    Public Overloads Sub Pesquisar(Atualizar As Boolean, Acrescentar As Boolean) Implements IControlador_Financeiro_Busca.Pesquisar
+        If Atualizar Then
+            If Contexto_Lista IsNot Contexto_Linha Then Contexto_Lista.Dispose()
+            Contexto_Lista = Nothing
+        End If
+        Executa_Pesquisa(Monta_Query_Pro(Contexto_Lista), 1, Acrescentar:=Acrescentar)
+    End Sub
+
+    ''' <summary>
     ''' Reads into Lista the accounts of the financial order Ordem_Pai (a movement's Ordem_Financeiro) of the kind
     ''' of Tipo_RecPag, or of both kinds with Todos_Tipos; by due date.
     ''' </summary>

@@ -14,6 +14,9 @@ Public Interface IControlador_Financeiro_Busca
 
     Sub Pesquisar()
 
+    ''' <summary>The search from its first page; Atualizar: in a fresh context; Acrescentar: added to the rows listed.</summary>
+    Sub Pesquisar(Atualizar As Boolean, Acrescentar As Boolean)
+
     ''' <summary>Acao runs each time a search ends with its rows in Lista.</summary>
     Sub Adicionar_Handler_Pesquisa_Concluida(Acao As Action)
 
