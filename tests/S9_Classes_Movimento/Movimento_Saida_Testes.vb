@@ -48,6 +48,21 @@ Public Class Movimento_Saida_Testes
         Assert.Equal("", Movimento_Item_Estoque(Estoque, Item(1, 3D, True), Item(1, 3D, False)))
     End Sub
 
+    <Fact>
+    Public Sub Precos_Com_Mais_De_Duas_Decimais_Sao_Arredondados_Para_O_SAT()
+        Dim Movimento As New Classe_Movimento_Saida_Tela_Saida(True)
+        Movimento.Linha = New Movimento
+        Movimento.Controlador_Itens.Lista_Adiciona_Linha(New Movimento_Item_Saida With {.Quantidade = 2D, .Preco_Unitario = 1.235D})
+        Movimento.Controlador_Itens.Lista_Adiciona_Linha(New Movimento_Item_Saida With {.Quantidade = 1D, .Preco_Unitario = 3.5D})
+        Assert.True(Movimento.Verifica_Se_Existem_Itens_Mais_2Decimais)
+
+        Movimento.Alterar_Preco_Unitario_Para_Duas_Decimais()
+
+        Assert.False(Movimento.Verifica_Se_Existem_Itens_Mais_2Decimais)
+        Assert.Equal(1.24D, Movimento.Controlador_Itens.Lista_Sem_Excluidos(0).Preco_Unitario)
+        Assert.Equal(5.98D, Movimento.Linha.Preco_Final_Somado)
+    End Sub
+
     Private Shared Function Movimento_Item_Estoque(Estoque As Func(Of Integer, Decimal), ParamArray Itens() As Movimento_Item) As String
         Return Classe_Movimento_Item.Mensagem_Sem_Estoque(Itens, Estoque)
     End Function
