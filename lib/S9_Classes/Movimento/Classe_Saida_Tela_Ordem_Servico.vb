@@ -74,6 +74,17 @@ Public Class Classe_Saida_Tela_Ordem_Servico
         Return Consulta.Where(Function(M) Movimentos.Contains(M.Ordem_Movimento))
     End Function
 
+    ''' <summary>
+    ''' Turns each service given from done to not done or back (the item's Servico_Concluido); the
+    ''' change goes with the next Gravar_Linha.
+    ''' </summary>
+    Public Sub Passar_Servicos_Concluido_Nao_Concluido(Itens As IEnumerable(Of Movimento_Item_Saida))
+        For Each Item In Itens
+            Item.Linha_Banco_Dados.Servico_Concluido = Not Item.Linha_Banco_Dados.Servico_Concluido
+        Next
+        Movimento_Alterado = True
+    End Sub
+
     ''' <summary>A new service order: the movement and its order data.</summary>
     Public Overrides Sub Nova_Linha()
         MyBase.Nova_Linha()
@@ -118,6 +129,17 @@ Public Class Classe_Saida_Tela_Ordem_Servico
 
     Private _Ordem_Tabela_Preco_Produto As Integer
     Private _Ordem_Tabela_Preco_Servico As Integer
+
+    ''' <summary>
+    ''' After the settings change or their changes are dropped, the order's price tables follow the
+    ''' settings' defaults again.
+    ''' </summary>
+    Public Sub Carrega_Valor_Configuracao()
+        _Ordem_Tabela_Preco_Produto = 0
+        _Ordem_Tabela_Preco_Servico = 0
+        Envia_Propriedade_Alterada("Ordem_Tabela_Preco_Produto")
+        Envia_Propriedade_Alterada("Ordem_Tabela_Preco_Servico")
+    End Sub
 
     ''' <summary>The price table of the order's parts (the settings' default until changed).</summary>
     Public Property Ordem_Tabela_Preco_Produto As Integer

@@ -12,8 +12,8 @@ Public Class Classe_Saida_Tela_Ordem_Servico_Configuracoes
         MyBase.New(Enumerador.Movimento.Telas.Telas_Movimento.Saida_Servico)
     End Sub
 
-    ''' <summary>Writes the changed settings.</summary>
-    Public Sub Salvar_Configuracoes()
+    ''' <summary>Writes the changed settings (at once, whether or not the caller waits: Aguardar).</summary>
+    Public Overridable Sub Salvar_Configuracoes(Optional Aguardar As Boolean = True)
         Gravar()
     End Sub
 

@@ -22,4 +22,15 @@ Public Class Classe_Saida_Tela_Ordem_Servico_Lancamento
 
     Public ReadOnly Property Tipo As Enumerador_Tela_Ordem_Servico_Lancamento
 
+    ''' <summary>The settings of the screen.</summary>
+    Public Shadows ReadOnly Property Controlador_Configuracao As Classe_Saida_Tela_Ordem_Servico_Configuracoes_Lancamento
+        Get
+            Return DirectCast(Configuracoes_Movimento, Classe_Saida_Tela_Ordem_Servico_Configuracoes_Lancamento)
+        End Get
+    End Property
+
+    Protected Overrides Function Criar_Configuracoes() As Classe_Configuracoes_Tela_Saida
+        Return New Classe_Saida_Tela_Ordem_Servico_Configuracoes_Lancamento
+    End Function
+
 End Class
