@@ -82,6 +82,11 @@ Partial Public Class Tela_Link_Financeiro_Contas
 
     End Sub
 
+    ''' <summary>Reads the account the link points at (by the filter the constructor built) into the controller.</summary>
+    Private Sub Carregar_Conta()
+        _Controlador.Acha1(_Pesquisa)
+    End Sub
+
     Private Sub B_Voltar_Click(sender As Object, e As RoutedEventArgs) Handles B_Voltar.Click
         S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(Me, 300, 0, True, Sub() RaiseEvent Fechou_Tela(), False, Nothing)
     End Sub

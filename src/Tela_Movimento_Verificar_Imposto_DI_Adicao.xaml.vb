@@ -100,12 +100,12 @@ Partial Public Class Tela_Movimento_Verificar_Imposto_DI_Adicao
 
             End Select
 
-            Exibir_Dialogo(Tela_Raiz, Tela_Em_Si, TipoCaixaDialogo.Aviso, "Atenção", ex.Message, 1, True, ctrl)
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, sender:=ctrl)
 
 
         Catch ex As Exception
 
-            Exibir_Dialogo(Tela_Raiz, Tela_Em_Si, TipoCaixaDialogo.Erro, "Erro", ex.Message, 1, , B_Confirmar)
+            Dialogo.Exibir_Erro(ex, Tela_Raiz, Tela_Em_Si, Retorno_Foco:=B_Confirmar)
 
         End Try
 

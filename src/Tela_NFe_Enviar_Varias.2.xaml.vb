@@ -11,7 +11,7 @@ Partial Public Class Tela_NFe_Enviar_Varias
             Exibir_Dialogo("Atenção", "Selecione uma NF-e para exportar.", B_Enviar, False)
             Return
         ElseIf Controlador.Lista_Selecionada.Count > 1 Then
-            Dialogo_Modal.Mostrar("Atenção", "Selecione apenas um item na lista para exportar.", B_Enviar, Nothing, Nothing, False, "OK", Tamanhos_Dialogo_Modal.Medio)
+            S9_Funcoes.Dialogo_Modal.Mostrar("Atenção", "Selecione apenas um item na lista para exportar.", B_Enviar, Nothing, Nothing, False, "OK", S9_Funcoes.Tamanhos_Dialogo_Modal.Medio)
             Return
         End If
 

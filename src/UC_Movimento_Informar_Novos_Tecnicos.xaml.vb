@@ -123,7 +123,7 @@ Public Class UC_Movimento_Informar_Novos_Tecnicos
 
         Catch ex As Exception
             ' Shows the validation error; the user can correct the choice and confirm again.
-            Mensagens.Erro_Ao_Retornar(ex)
+            Dialogo.Exibir_Erro(ex, _Container_Raiz, _Container_Desabilitar)
         End Try
 
     End Sub

@@ -70,6 +70,12 @@ Public Module Ex_Enumeradores
         Return Nothing
     End Function
 
+    ''' <summary>Ler_Item called on the text itself (Nome_Tela.Ler_Item(Of TEnum)(Pelo_Nome)).</summary>
+    <Extension()>
+    Public Function Ler_Item(Of TEnum)(Valor As String, Optional Pelo_Nome As Boolean = False) As TEnum
+        Return Ler_Item(Of TEnum, String)(Valor, Pelo_Nome)
+    End Function
+
     Private Function Iguais(A As Object, B As Object) As Boolean
         If A Is Nothing OrElse B Is Nothing Then Return A Is Nothing AndAlso B Is Nothing
         Return String.Equals(Convert.ToString(A).Trim(), Convert.ToString(B).Trim(), StringComparison.OrdinalIgnoreCase)
