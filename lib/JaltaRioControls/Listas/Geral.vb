@@ -32,6 +32,24 @@ Namespace Global.S9_Ambiente.Enumerador.Listas
             New Enum_Combo("N", "N", "Não contribuinte", Nothing),
             New Enum_Combo("O", "O", "Órgão público", Nothing)}
 
+        ''' <summary>
+        ''' The units of measure the import content form (FCI) accepts for an item's sale unit, spelled as the form's
+        ''' validator takes them (upper case, exact).
+        ''' </summary>
+        Public ReadOnly Property Lista_Unidade_Vendas_FCI As Lista_Combo
+            Get
+                Dim Lista As New Lista_Combo
+                For Each Unidade In {"AMPOLA", "BALDE", "BANDEJ", "BARRA", "BISNAG", "BLOCO", "BOBINA", "BOMB", "CAPS", "CART", "CENTO",
+                                     "CJ", "CM", "CM2", "CX", "CX2", "CX3", "CX5", "CX10", "CX15", "CX20", "CX25", "CX50", "CX100",
+                                     "DISP", "DUZIA", "EMBAL", "FARDO", "FOLHA", "FRASCO", "GALAO", "GF", "GRAMAS", "JOGO", "K", "KG",
+                                     "KIT", "LATA", "LITRO", "M", "M2", "M3", "MILHEI", "ML", "MWH", "PACOTE", "PALETE", "PARES", "PC",
+                                     "POTE", "RESMA", "ROLO", "SACO", "SACOLA", "TAMBOR", "TANQUE", "TON", "TUBO", "UNID", "VASIL", "VIDRO"}
+                    Lista.Add(New Enum_Combo(Unidade, Unidade, Unidade, Nothing))
+                Next
+                Return Lista
+            End Get
+        End Property
+
     End Module
 
 End Namespace
