@@ -240,4 +240,15 @@ Public Class Funcionarios
     <System.ComponentModel.DataAnnotations.Schema.NotMapped>
     Public Property Permissoes As List(Of Funcionarios_Conf)
 
+    Private _Nascimento As Date?
+    ''' <summary>The employee's date of birth (the birthdays notice of the notices board reads it).</summary>
+    Public Property Nascimento As Date?
+        Get
+            Return _Nascimento
+        End Get
+        Set(value As Date?)
+            SetProperty(_Nascimento, value)
+        End Set
+    End Property
+
 End Class
