@@ -117,13 +117,13 @@ Partial Public Class Tela_Financeiro_Recibo_Busca
     Private Sub Filial_Busca_Clicou_Lupa(sender As Object, e As Clicou_LupaEventArgs) Handles Filial_Busca.Clicou_Lupa
 
         Tela_Pai.Controlador.Filtro.Detalhe_Filial.Selecionar(Tela_Pai.Tela_Raiz, Tela_Em_Si_Recibos_Busca, "Filiais - Busca", Filial_Busca, ,
-                                                              Filial_Busca.Text, , , , String.Empty, Campos_Retorno:={"Nome", "Código"}, Retorno_Foco:=Filial_Busca)
+                                                              Filial_Busca.Text, , , , String.Empty, Campos_Retorno:={"Nome", "Código"}, Controle_Retorno:=Filial_Busca)
     End Sub
     Private Sub Funcionario_Busca_Clicou_Lupa(sender As Object, e As Clicou_LupaEventArgs) Handles Funcionario_Busca.Clicou_Lupa
 
         _Pesquisa_Funcionarios = New Tela_Busca_Simples(Of S9DbContext, Funcionarios, Funcionarios, Classe_Funcionarios, Tela_Funcionarios)("Funcionários - Busca",
           {"Busca_Simples_Funcionarios", "Busca_Media_Funcionarios", "Busca_Completa_Funcionarios"},
-           "Estilo_Expander_Busca_Financeiro", "Estilo_Borda_Externa_Financeiro", "Nome", New Tela_Funcionarios_Busca_Filtro(), Versao_Shop:=Ambiente.Versao_Shop.Matriz, Link_Controle_Dados_Pesquisa:=New Classe_Funcionarios(False, False))
+           "Estilo_Expander_Busca_Financeiro", "Estilo_Borda_Externa_Financeiro", "Nome", New Tela_Funcionarios_Busca_Filtro(), Versao_Shop:=Ambiente.Versao_Shop.Matriz, Controlador:=New Classe_Funcionarios(False, False))
 
         AddHandler _Pesquisa_Funcionarios.Alterou_Template,
             Sub(send As Object, Nome_Template As String)
@@ -136,7 +136,7 @@ Partial Public Class Tela_Financeiro_Recibo_Busca
             .Registros_Pagina = 3
         End With
 
-        _Pesquisa_Funcionarios.Abrir_Selecao(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Origem_Recibo, Funcionario_Busca.Text, RetornoFoco:=Funcionario_Busca)
+        _Pesquisa_Funcionarios.Abrir_Selecao(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Origem_Recibo, Funcionario_Busca.Text, Retorno_Foco_Cancelamento:=Funcionario_Busca)
 
     End Sub
     Private Sub Cliente_Fornecedor_Codigo_Clicou_Lupa(sender As Object, e As RoutedEventArgs) Handles Cliente_Busca.Clicou_Lupa
@@ -227,7 +227,7 @@ Partial Public Class Tela_Financeiro_Recibo_Busca
 
         _Pesquisa_Fornecedor_Cliente = New Tela_Busca_Simples(Of S9DbContext, Cli_For, Cli_For_Movimento, Classe_Cli_For, Tela_Cli_For)(Titulo,
            {"Busca_Simples_CliFor", "Busca_Media_CliFor", "Busca_Completa_CliFor"},
-            "Estilo_Expander_Busca_Financeiro", "Estilo_Borda_Externa_Financeiro", "Nome", New CustomerSupplierSearchFilterView, Versao_Shop:=Ambiente.Versao_Shop.Matriz, Link_Controle_Dados_Pesquisa:=New Classe_Cli_For(False, False))
+            "Estilo_Expander_Busca_Financeiro", "Estilo_Borda_Externa_Financeiro", "Nome", New CustomerSupplierSearchFilterView, Versao_Shop:=Ambiente.Versao_Shop.Matriz, Controlador:=New Classe_Cli_For(False, False))
 
         ' Any template change turns photos on here, unlike the employee search, which enables them
         ' only for the complete template.
@@ -259,7 +259,7 @@ Partial Public Class Tela_Financeiro_Recibo_Busca
         _Pesquisa_Fornecedor_Cliente.MinHeight = Me.ActualHeight
         _Pesquisa_Fornecedor_Cliente.MinWidth = Me.ActualWidth
 
-        _Pesquisa_Fornecedor_Cliente.Abrir_Selecao(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Retorno_Foco, Texto_Inicial, RetornoFoco:=Retorno_Foco_Cancelamento)
+        _Pesquisa_Fornecedor_Cliente.Abrir_Selecao(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Retorno_Foco, Texto_Inicial, Retorno_Foco_Cancelamento:=Retorno_Foco_Cancelamento)
 
     End Sub
 

@@ -76,7 +76,8 @@ Public Class Tela_Financeiro_Recibo_Reimpressao
     Private Sub B_Imprimir_Click(sender As Object, e As RoutedEventArgs) Handles B_Imprimir.Click
 
         Dim Grid = DataGrid_Recibos
-        Dim Item = CType(Grid.SelectedItem, View_Recibos)
+        Dim Item = CType(Grid.SelectedItem, Recibos)
+        If Item Is Nothing Then Exit Sub
 
         Tela_Recibo.Abrir_Recibo(Item.Ordem, True)
 
