@@ -63,6 +63,23 @@ Public Class Movimento_Saida_Testes
         Assert.Equal(5.98D, Movimento.Linha.Preco_Final_Somado)
     End Sub
 
+    <Fact>
+    Public Sub Venda_Efetivada_Sai_Do_Estoque_E_Desefetivada_Volta()
+        Dim Venda As New Movimento With {.Ordem = 7, .Ordem_Filial = 1, .Tipo_Operacao = "S"}
+        Dim Item As New Movimento_Item_Saida With {.Quantidade = 3D}
+        Item.Linha_Banco_Dados.Ordem_Movimento = 7
+        Item.Linha_Banco_Dados.Ordem_Prod_Serv = 5
+        Dim Saldo = Function() Classe_ProdServ_Estoque.Saldo({Item.Linha_Banco_Dados}.AsQueryable(), {Venda}.AsQueryable(), 5, 1)
+
+        Classe_Movimento.Marcar_Estoque_Efetivado(Venda, {Item}, True)
+        Assert.Equal(-3D, Saldo())
+        Assert.Equal(1D, Venda.Efetivado_Estoque)
+
+        Classe_Movimento.Marcar_Estoque_Efetivado(Venda, {Item}, False)
+        Assert.Equal(0D, Saldo())
+        Assert.Equal(0D, Venda.Efetivado_Estoque)
+    End Sub
+
     Private Shared Function Movimento_Item_Estoque(Estoque As Func(Of Integer, Decimal), ParamArray Itens() As Movimento_Item) As String
         Return Classe_Movimento_Item.Mensagem_Sem_Estoque(Itens, Estoque)
     End Function

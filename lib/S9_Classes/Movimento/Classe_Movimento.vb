@@ -1106,6 +1106,39 @@ Public MustInherit Class Classe_Movimento
     End Function
 #End Region
 
+#Region "Efetivar estoque"
+    ''' <summary>
+    ''' Effects the movement's stock, or undoes it with Desefetiva: each product item not deleted
+    ''' counts in the stock or stops counting (Marcar_Estoque_Efetivado) and the movement is written;
+    ''' a product's stock is what the effected items bring in less what they take out
+    ''' (Classe_ProdServ_Estoque). With Necessita_Efetivacao an operation that does not move stock
+    ''' effects nothing. True when done, False when the writing failed.
+    ''' </summary>
+    Public Function Efetiva_Estoque(Desefetiva As Boolean, Necessita_Efetivacao As Boolean) As Task(Of Boolean)
+        If Linha Is Nothing Then Return Task.FromResult(False)
+        If Necessita_Efetivacao AndAlso Controlador_Operacoes.Linha IsNot Nothing AndAlso Controlador_Operacoes.Linha.Movimenta_Estoque = 0 Then Return Task.FromResult(True)
+        Marcar_Estoque_Efetivado(Linha, Controlador_Itens.Lista_Produtos_Sem_Excluidos, Not Desefetiva)
+        Dim Erro As Exception = Nothing
+        Dim Concluiu As Gravacao_ConcluidaEventHandler = Sub(ex) Erro = ex
+        AddHandler Gravacao_Concluida, Concluiu
+        Try
+            Gravar_Linha()
+        Finally
+            RemoveHandler Gravacao_Concluida, Concluiu
+        End Try
+        If Erro IsNot Nothing Then Marcar_Estoque_Efetivado(Linha, Controlador_Itens.Lista_Produtos_Sem_Excluidos, Desefetiva)
+        Return Task.FromResult(Erro Is Nothing)
+    End Function
+
+    ''' <summary>Makes the items count in the stock (each with its quantity) or stop counting, and marks the movement so.</summary>
+    Public Shared Sub Marcar_Estoque_Efetivado(Movimento As Movimento, Itens As IEnumerable(Of Movimento_Item), Efetivar As Boolean)
+        For Each Item In Itens
+            Item.Linha_Banco_Dados.Estoque_Efetivado = If(Efetivar, Item.Quantidade, 0D)
+        Next
+        Movimento.Efetivado_Estoque = If(Efetivar, 1D, 0D)
+    End Sub
+#End Region
+
 #Region "Log"
 
     ''' <summary>
