@@ -66,4 +66,34 @@ Public Class View_Movimento_Cotacao_Compra_Fornecedores
         End Set
     End Property
 
+    Private _Ordem_Cotacao As Integer
+    Public Property Ordem_Cotacao As Integer
+        Get
+            Return _Ordem_Cotacao
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Cotacao, value)
+        End Set
+    End Property
+
+    Private _Cli_For_Fone_1 As String
+    Public Property Cli_For_Fone_1 As String
+        Get
+            Return _Cli_For_Fone_1
+        End Get
+        Set(value As String)
+            SetProperty(_Cli_For_Fone_1, value)
+        End Set
+    End Property
+
+    Private _Cli_For_Fone_2 As String
+    Public Property Cli_For_Fone_2 As String
+        Get
+            Return _Cli_For_Fone_2
+        End Get
+        Set(value As String)
+            SetProperty(_Cli_For_Fone_2, value)
+        End Set
+    End Property
+
 End Class

@@ -1,0 +1,25 @@
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports S9_Excecao.Excecoes.Validacao
+Imports Xunit
+
+Public Class Movimento_Pedidos_Testes
+
+    <Fact>
+    Public Sub Cotacao_Item_Repetido_E_Por_Produto_Cor_E_Tamanho()
+        Dim Lista = {New View_Movimento_Cotacao_Compra_Prod_Serv With {.Ordem_Prod_Serv = 7, .Ordem_Cor = 1, .Ordem_Tamanho = 2}}
+        Assert.True(Classe_Movimento_Cotacao_Compra_Prod_Serv.Contem(Lista, New View_Movimento_Cotacao_Compra_Prod_Serv With {.Ordem_Prod_Serv = 7, .Ordem_Cor = 1, .Ordem_Tamanho = 2}))
+        Assert.False(Classe_Movimento_Cotacao_Compra_Prod_Serv.Contem(Lista, New View_Movimento_Cotacao_Compra_Prod_Serv With {.Ordem_Prod_Serv = 7, .Ordem_Cor = 1, .Ordem_Tamanho = 3}))
+        Assert.False(Classe_Movimento_Cotacao_Compra_Prod_Serv.Contem(Lista, Lista(0)))
+    End Sub
+
+    <Fact>
+    Public Sub Cotacao_Item_Exige_Produto_E_Quantidade()
+        Dim Sem_Produto = Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Classe_Movimento_Cotacao_Compra_Prod_Serv.Validar_Item(New View_Movimento_Cotacao_Compra_Prod_Serv With {.Quantidade = 1}))
+        Assert.Equal("Produto", Sem_Produto.Nome_Campo)
+        Dim Sem_Quantidade = Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Classe_Movimento_Cotacao_Compra_Prod_Serv.Validar_Item(New View_Movimento_Cotacao_Compra_Prod_Serv With {.Ordem_Prod_Serv = 7}))
+        Assert.Equal("Quantidade", Sem_Quantidade.Nome_Campo)
+        Classe_Movimento_Cotacao_Compra_Prod_Serv.Validar_Item(New View_Movimento_Cotacao_Compra_Prod_Serv With {.Ordem_Prod_Serv = 7, .Quantidade = 2})
+    End Sub
+
+End Class
