@@ -990,4 +990,16 @@ Public Class Movimento
         End Set
     End Property
 
+    ''' <summary>The customer of the movement (Ordem_Cli_For), as its link card names it.</summary>
+    <System.ComponentModel.DataAnnotations.Schema.NotMapped>
+    Public ReadOnly Property Ordem_Cliente As Integer
+        Get
+            Return Ordem_Cli_For
+        End Get
+    End Property
+
+    ''' <summary>The commissioned party of the movement: the first one its items name (read with the movement's link card).</summary>
+    <System.ComponentModel.DataAnnotations.Schema.NotMapped>
+    Public Property Ordem_Comissionado As Integer
+
 End Class
