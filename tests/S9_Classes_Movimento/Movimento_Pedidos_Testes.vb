@@ -22,4 +22,14 @@ Public Class Movimento_Pedidos_Testes
         Classe_Movimento_Cotacao_Compra_Prod_Serv.Validar_Item(New View_Movimento_Cotacao_Compra_Prod_Serv With {.Ordem_Prod_Serv = 7, .Quantidade = 2})
     End Sub
 
+    <Fact>
+    Public Sub Recebe_So_Transferencia_Efetivada_Para_A_Filial_E_Nao_Recebida()
+        Dim Efetivada = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Situacao_Transferencia.Efetivada)
+        Dim Pendente = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Situacao_Transferencia.Pendente)
+        Classe_Transferencia_Entre_Filiais_Receber_Transferencia.Validar_Recebimento(New Movimento_Transferencias With {.Situacao = Efetivada, .Ordem_Filial_Para = 2}, 2)
+        Assert.Throws(Of Campo_Incorreto)(Sub() Classe_Transferencia_Entre_Filiais_Receber_Transferencia.Validar_Recebimento(New Movimento_Transferencias With {.Situacao = Pendente, .Ordem_Filial_Para = 2}, 2))
+        Assert.Throws(Of Campo_Incorreto)(Sub() Classe_Transferencia_Entre_Filiais_Receber_Transferencia.Validar_Recebimento(New Movimento_Transferencias With {.Situacao = Efetivada, .Ordem_Filial_Para = 3}, 2))
+        Assert.Throws(Of Campo_Incorreto)(Sub() Classe_Transferencia_Entre_Filiais_Receber_Transferencia.Validar_Recebimento(New Movimento_Transferencias With {.Situacao = Efetivada, .Ordem_Filial_Para = 2, .Ordem_Movimento_Entrada = 9}, 2))
+    End Sub
+
 End Class

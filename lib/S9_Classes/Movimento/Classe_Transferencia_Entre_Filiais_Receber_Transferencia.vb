@@ -1,0 +1,150 @@
+Imports S9_Ambiente
+Imports S9_Classe_Dados
+Imports S9_Excecao.Excecoes.Validacao
+Imports S9_Utilitarios_Dados
+
+''' <summary>
+''' The receiving of a transfer sent to this branch: the transfer chosen (Detalhes_Transferencia,
+''' its movement's key) is read into Controlador_Transferencia, and Receber_Transferencia enters
+''' its items in this branch as an entry of the entry operation (Detalhe_Operacao_Entrada) from the
+''' supplier chosen (Controlador_Transferencia.Ordem_Cli_For), marking the transfer received. As a
+''' search controller it lists the effected transfers to this branch not yet received.
+''' </summary>
+Public Class Classe_Transferencia_Entre_Filiais_Receber_Transferencia
+    Inherits S9Classe_Dados(Of Movimento_Transferencias)
+    Implements IClasse_Dados_Busca_Simples
+
+    Private _Texto_Pesquisa As String = ""
+    Private _Controlador_Transferencia As Classe_Saida_Tela_Transferencia
+
+    Public Sub New()
+        MyBase.New(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+        Carrega_Valor_Configuracao()
+    End Sub
+
+    ''' <summary>The transfer being received (movement, items and transfer data).</summary>
+    Public ReadOnly Property Controlador_Transferencia As Classe_Saida_Tela_Transferencia
+        Get
+            If _Controlador_Transferencia Is Nothing Then _Controlador_Transferencia = New Classe_Saida_Tela_Transferencia(False)
+            Return _Controlador_Transferencia
+        End Get
+    End Property
+
+    ''' <summary>The transfer settings (the entry operation kept for receiving).</summary>
+    Public ReadOnly Property Controlador_Configuracao As Classe_Saida_Tela_Transferencia_Configuracoes
+        Get
+            Return Controlador_Transferencia.Controlador_Configuracao
+        End Get
+    End Property
+
+    ''' <summary>The transfer chosen, by its number; Valor_Salvar is the transfer's movement.</summary>
+    Public ReadOnly Property Detalhes_Transferencia As New Detalhes_Sub_Tabela(Of Movimento_Transferencias)(S9DbContext.Conexao, "Numero", "Descricao", "Ordem_Movimento")
+
+    ''' <summary>The entry operation of the receiving.</summary>
+    Public ReadOnly Property Detalhe_Operacao_Entrada As New Detalhes_Sub_Tabela(Of Operacoes)(S9DbContext.Conexao, "Codigo", "Nome", "Ordem")
+
+    ''' <summary>The filters of the transfer search.</summary>
+    Public ReadOnly Property Controlador_Filtro As Classe_Configuracoes_Filtros_Transferencia
+        Get
+            Return Controlador_Transferencia.Controlador_Filtro
+        End Get
+    End Property
+
+    ''' <summary>Whether the search reads the products' photos.</summary>
+    Public Property Pesquisar_Fotos As Boolean
+
+    ''' <summary>The entry operation of the settings becomes the receiving's.</summary>
+    Public Sub Carrega_Valor_Configuracao()
+        Dim Ordem = Controlador_Configuracao.ORDEM_OPERACAO_ENTRADA
+        If Ordem = 0 Then Detalhe_Operacao_Entrada.Inicializar() Else Detalhe_Operacao_Entrada.Valor_Salvar = Ordem
+    End Sub
+
+    ''' <summary>Back to no transfer chosen, the settings' operation and no supplier.</summary>
+    Public Sub Limpar_Campos()
+        Detalhes_Transferencia.Inicializar()
+        Controlador_Transferencia.Nova_Linha()
+        Controlador_Transferencia.Codigo_Cli_For = ""
+        Controlador_Transferencia.Nome_Cli_For = ""
+        Carrega_Valor_Configuracao()
+    End Sub
+
+    Private Function Ordem_Movimento_Transferencia() As Integer
+        Dim Ordem = Classe_Configuracoes_Filtros_Movimento.Ordem_Detalhe(Detalhes_Transferencia)
+        If Ordem = 0 Then Throw New Campo_Obrigatorio_Branco("Transferência", "Informe a transferência a receber.")
+        Return Ordem
+    End Function
+
+    ''' <summary>
+    ''' Reads the chosen transfer with its items, to be confirmed; only an effected transfer to this
+    ''' branch, not yet received, may be received.
+    ''' </summary>
+    Public Sub Carregar_Transferencia_Confirmacao()
+        Dim Ordem = Ordem_Movimento_Transferencia()
+        Controlador_Transferencia.Pesquisa_Linha(Ordem, 0, True)
+        If Not Controlador_Transferencia.Achou_Linha Then Throw New Campo_Incorreto("Transferência", "A transferência não foi encontrada.")
+        Dim Dados = Controlador_Transferencia.Controlador_Saida_Transferencia.Linha
+        Validar_Recebimento(Dados, If(Ambiente.Filial_Atual.Instancia Is Nothing, 0, CInt(Ambiente.Filial_Atual.Instancia.Ordem)))
+    End Sub
+
+    ''' <summary>Refuses a transfer that is pending, goes to another branch or was already received.</summary>
+    Public Shared Sub Validar_Recebimento(Dados As Movimento_Transferencias, Ordem_Filial_Atual As Integer)
+        If Dados Is Nothing Then Throw New Campo_Obrigatorio_Branco("Transferência", "Informe a transferência a receber.")
+        If Dados.Situacao <> Classe_Movimento_Transferencias.Codigo(Enumerador.Situacao_Transferencia.Efetivada) Then Throw New Campo_Incorreto("Transferência", "Esta transferência ainda não foi efetivada.")
+        If Dados.Ordem_Filial_Para <> Ordem_Filial_Atual Then Throw New Campo_Incorreto("Transferência", "Esta transferência não é destinada a esta filial.")
+        If Dados.Ordem_Movimento_Entrada <> 0 Then Throw New Campo_Incorreto("Transferência", "Esta transferência já foi recebida.")
+    End Sub
+
+    ''' <summary>
+    ''' Enters the items of the transfer in this branch as an entry of the entry operation from the
+    ''' supplier chosen, and marks the transfer received by that entry. An item refused stops it.
+    ''' </summary>
+    Public Sub Receber_Transferencia(Tela As System.Windows.Threading.Dispatcher)
+        Carregar_Transferencia_Confirmacao()
+        Dim Ordem_Operacao = Classe_Configuracoes_Filtros_Movimento.Ordem_Detalhe(Detalhe_Operacao_Entrada)
+        If Ordem_Operacao = 0 Then Throw New Campo_Obrigatorio_Branco("Operação de Entrada", "Informe a operação de entrada.")
+        Dim Ordem_Fornecedor = Controlador_Transferencia.Ordem_Cli_For
+        If Ordem_Fornecedor = 0 Then Throw New Campo_Obrigatorio_Branco("Fornecedor", "Informe o fornecedor da entrada.")
+
+        Dim Entrada = Controlador_Transferencia.Controlador_Entrada_Transferencia
+        Entrada.Nova_Linha()
+        Dim Operacao As Operacoes
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Operacao = Contexto.Set(Of Operacoes)().FirstOrDefault(Function(O) O.Ordem = Ordem_Operacao)
+        End Using
+        If Operacao Is Nothing Then Throw New Campo_Incorreto("Operação de Entrada", "A operação de entrada não foi encontrada.")
+        Entrada.Troca_Operacao(Operacao)
+        Entrada.Inicia_Cli_For(Ordem_Fornecedor)
+        Dim Erros = Entrada.Importar_Itens(Controlador_Transferencia.Controlador_Itens.Lista_Sem_Excluidos, Nothing)
+        If Erros.Count > 0 Then
+            Throw New Campo_Incorreto("Produtos", String.Join(vbNewLine, Erros.Select(Function(E) E.Key.Linha_Banco_Dados.Codigo & ": " & E.Value.Message)))
+        End If
+        Entrada.Gravar_Linha()
+
+        With Controlador_Transferencia.Controlador_Saida_Transferencia
+            .Linha.Ordem_Movimento_Entrada = CInt(Entrada.Linha.Ordem)
+            .Linha.Ordem_Operacao_Entrada = Ordem_Operacao
+            .Gravar_Linha()
+        End With
+    End Sub
+
+#Region "Busca"
+
+    ''' <summary>Searches the effected transfers to this branch not yet received whose number or description holds the text.</summary>
+    Public Overloads Sub Pesquisar(Texto As String) Implements IClasse_Dados_Busca_Simples.Pesquisar
+        _Texto_Pesquisa = If(Texto, "").Trim
+        MyBase.Pesquisar()
+    End Sub
+
+    Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
+        Dim Efetivada = Classe_Movimento_Transferencias.Codigo(Enumerador.Situacao_Transferencia.Efetivada)
+        Dim Filial = If(Ambiente.Filial_Atual.Instancia Is Nothing, 0, CInt(Ambiente.Filial_Atual.Instancia.Ordem))
+        Dim Texto = _Texto_Pesquisa
+        Dim Consulta = Contexto_Pesquisa.Set(Of Movimento_Transferencias)().Where(Function(T) T.Situacao = Efetivada AndAlso T.Ordem_Filial_Para = Filial AndAlso T.Ordem_Movimento_Entrada = 0)
+        If Texto <> "" Then Consulta = Consulta.Where(Function(T) T.Numero.Contains(Texto) OrElse T.Descricao.Contains(Texto))
+        Return Consulta.OrderByDescending(Function(T) T.Ordem).ToList().
+            Select(Function(T) New Movimento_Transferencia_Detalhes With {.Ordem = T.Ordem, .Numero = T.Numero, .Ordem_Movimento = T.Ordem_Movimento, .Descricao = T.Descricao, .Situacao = T.Situacao, .Data = T.Data_Transferencia}).AsQueryable()
+    End Function
+
+#End Region
+
+End Class
