@@ -13,13 +13,13 @@ Public Class UC_Contagens_Abertas
         Handles_Mensagens.Desconectar()
     End Sub
 
-    Dim _Contagem As Contagens
+    Dim _Contagem As Contagem_Estoque
     ''' <summary>
     ''' Contagem is only stored. The count that gets opened is chosen from
     ''' Handles_Mensagens.Codigo_Contagem, not from this property.
     ''' </summary>
-    Public Property Contagem As Contagens
-        Set(value As Contagens)
+    Public Property Contagem As Contagem_Estoque
+        Set(value As Contagem_Estoque)
             _Contagem = value
         End Set
         Get

@@ -22,12 +22,12 @@ Public Class UC_Contatos_Pendentes
         ' Only order and client requests are handled. Requests for any other screen are ignored.
         Select Case tela
             Case Telas.ESC_PEDIDOS
-                Dim Pedido As Pedido_Venda = Nothing
+                Dim Pedido As Movimento = Nothing
                 ' The order number is formatted to 9 digits before it is used as the Numero_Pedido
                 ' key.
                 Acao_Interacao_Tela.Abrir_Manutencao(Tela_Raiz, Tela_Em_Si, Controlador, "Pedidos.Tela_Pedidos_Venda", "Pedido", S9_Funcoes.Funcoes.Formato_Para_Digitos(e.Cod1, 9), "Numero_Pedido", False, Pedido)
             Case Telas.ESC_CLIENTES
-                Dim Cliente As Clientes = Nothing
+                Dim Cliente As Cli_For = Nothing
                 ' The client code is formatted to 7 digits before it is used as the Codigo key.
                 Acao_Interacao_Tela.Abrir_Manutencao(Tela_Raiz, Tela_Em_Si, Controlador, "Cadastros.UC_Ficha_Cadastral_Cliente", "Cliente", S9_Funcoes.Funcoes.Formato_Para_Digitos(e.Cod1, 7), "Codigo", False, Cliente)
 

@@ -5,12 +5,12 @@ Public Class UC_Documentos_Vencidos
 
     End Sub
 
-    Dim _Controlador As ViewModel
+    Dim _Controlador As S9_Classes.Classe_Aviso_Documentos_Vencidos
     ''' <summary>
     ''' The setter only stores the controller. Nothing is searched or loaded from it here.
     ''' </summary>
-    Public Property Controlador As ViewModel
-        Set(value As ViewModel)
+    Public Property Controlador As S9_Classes.Classe_Aviso_Documentos_Vencidos
+        Set(value As S9_Classes.Classe_Aviso_Documentos_Vencidos)
             _Controlador = value
         End Set
         Get

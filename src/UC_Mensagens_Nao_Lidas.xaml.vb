@@ -17,9 +17,9 @@ Public Class UC_Mensagens_Nao_Lidas
     WithEvents Handles_Mensagens As New Handles_Mensagens
 
 
-    Dim _Controlador As ViewModel
-    Public Property Controlador As ViewModel
-        Set(value As ViewModel)
+    Dim _Controlador As S9_Classes.Classe_Aviso_Mensagens_Nao_Lidas
+    Public Property Controlador As S9_Classes.Classe_Aviso_Mensagens_Nao_Lidas
+        Set(value As S9_Classes.Classe_Aviso_Mensagens_Nao_Lidas)
             _Controlador = value
 
         End Set

@@ -360,4 +360,17 @@ Public Class JaltaRioSliderItem
         End Set
     End Property
 
+    ''' <summary>Raised when the tab is selected (the selector's Selected event).</summary>
+    Public Custom Event Selected As RoutedEventHandler
+        AddHandler(value As RoutedEventHandler)
+            [AddHandler](Primitives.Selector.SelectedEvent, value)
+        End AddHandler
+        RemoveHandler(value As RoutedEventHandler)
+            [RemoveHandler](Primitives.Selector.SelectedEvent, value)
+        End RemoveHandler
+        RaiseEvent(sender As Object, e As RoutedEventArgs)
+            [RaiseEvent](e)
+        End RaiseEvent
+    End Event
+
 End Class

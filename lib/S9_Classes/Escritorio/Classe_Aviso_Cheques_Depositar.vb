@@ -32,4 +32,10 @@ Public Class Classe_Aviso_Cheques_Depositar
         Return Atualizar_Aviso()
     End Function
 
+    Public ReadOnly Property Lista_Cheques_Depositar As IList
+        Get
+            Return Lista
+        End Get
+    End Property
+
 End Class

@@ -20,4 +20,10 @@ Public Class Classe_Aviso_Contas_Receber
         Return Atualizar_Aviso()
     End Function
 
+    Public ReadOnly Property Lista_Contas_Receber As IList
+        Get
+            Return Lista
+        End Get
+    End Property
+
 End Class

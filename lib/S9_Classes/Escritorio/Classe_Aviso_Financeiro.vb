@@ -78,6 +78,7 @@ Public MustInherit Class Classe_Aviso_Financeiro
         End Using
         Inicia_Lista_Nao_Editavel(Of View_Contas_Receber_Pagar)(Linhas)
         Total = Linhas.Sum(Function(L) L.Valor_Total)
+        Envia_Propriedade_Alterada(String.Empty)
     End Sub
 
 End Class

@@ -34,6 +34,8 @@ Public Class Classe_Quadro_Avisos
     Public ReadOnly Property Controlador_Aviso_A_Fazer As New Classe_Aviso_A_Fazer
     Public ReadOnly Property Controlador_Aviso_Agenda_Aniversariantes As New Classe_Aviso_Agenda_Aniversariantes
     Public ReadOnly Property Controlador_Aviso_Compromissos As New Classe_Aviso_Compromissos
+    Public ReadOnly Property Controlador_Aviso_Documentos_Vencidos As New Classe_Aviso_Documentos_Vencidos
+    Public ReadOnly Property Controlador_Aviso_Mensagens_Nao_Lidas As New Classe_Aviso_Mensagens_Nao_Lidas
     Public ReadOnly Property Controlador_Aviso_Contatos_Pendentes As New Classe_Aviso_Contatos_Pendentes
     Public ReadOnly Property Controlador_Aviso_Funcionarios_Aniversariantes As New Classe_Aviso_Funcionarios_Aniversariantes
     Public ReadOnly Property Controlador_Aviso_Contagens_Abertas As New Classe_Aviso_Contagens_Abertas
@@ -135,7 +137,9 @@ Public Class Classe_Quadro_Avisos
         Dim C = Configuracoes_Funcionarios
         Total_Escritorio = Await Contar({Aviso(C.VER_A_FAZER, Controlador_Aviso_A_Fazer),
                                          Aviso(C.VER_ANIVERSARIANTES_DIA, Controlador_Aviso_Agenda_Aniversariantes),
-                                         Aviso(C.VER_COMPROMISSOS_DIA, Controlador_Aviso_Compromissos)})
+                                         Aviso(C.VER_COMPROMISSOS_DIA, Controlador_Aviso_Compromissos),
+                                         Aviso(C.VER_DOCUMENTOS_VENCIDOS, Controlador_Aviso_Documentos_Vencidos),
+                                         Aviso(C.VER_MENSAGENS_NAO_LIDAS, Controlador_Aviso_Mensagens_Nao_Lidas)})
     End Function
 
     ''' <summary>Reads the newest log entries of the branch (the system tab).</summary>
