@@ -830,4 +830,65 @@ Public Class View_Movimento_Prod_Serv
         End Set
     End Property
 
+    ''' <summary>The codes and names of the item's colour, size and edition.</summary>
+    Private _Codigo_Cor As String
+    Public Property Codigo_Cor As String
+        Get
+            Return _Codigo_Cor
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_Cor, value)
+        End Set
+    End Property
+
+    Private _Nome_Cor As String
+    Public Property Nome_Cor As String
+        Get
+            Return _Nome_Cor
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Cor, value)
+        End Set
+    End Property
+
+    Private _Codigo_Tamanho As String
+    Public Property Codigo_Tamanho As String
+        Get
+            Return _Codigo_Tamanho
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_Tamanho, value)
+        End Set
+    End Property
+
+    Private _Nome_Tamanho As String
+    Public Property Nome_Tamanho As String
+        Get
+            Return _Nome_Tamanho
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Tamanho, value)
+        End Set
+    End Property
+
+    Private _Codigo_Edicao As String
+    Public Property Codigo_Edicao As String
+        Get
+            Return _Codigo_Edicao
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_Edicao, value)
+        End Set
+    End Property
+
+    Private _Nome_Edicao As String
+    Public Property Nome_Edicao As String
+        Get
+            Return _Nome_Edicao
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Edicao, value)
+        End Set
+    End Property
+
 End Class

@@ -190,6 +190,28 @@ Public MustInherit Class Classe_Movimento
         End Get
     End Property
 
+    Private _Controlador_Importacao_XML As Classe_Importacao_XML
+    Private _Importacao_XML_Ativo As Boolean = True
+
+    ''' <summary>The import of a supplier's NF-e XML into the movement.</summary>
+    Public ReadOnly Property Controlador_Importacao_XML As Classe_Importacao_XML
+        Get
+            If _Controlador_Importacao_XML Is Nothing Then _Controlador_Importacao_XML = New Classe_Importacao_XML(Me)
+            Return _Controlador_Importacao_XML
+        End Get
+    End Property
+
+    ''' <summary>Whether a note's XML may be opened (False while one read waits to be imported).</summary>
+    Public Property Importacao_XML_Ativo As Boolean
+        Get
+            Return _Importacao_XML_Ativo
+        End Get
+        Set(value As Boolean)
+            _Importacao_XML_Ativo = value
+            Envia_Propriedade_Alterada("Importacao_XML_Ativo")
+        End Set
+    End Property
+
     Private _Controlador_Conhecimentos_Frete As Classe_Movimento_Documentos_Fiscais_Conhecimento_Frete
 
     ''' <summary>The freight bills of the movement's goods.</summary>

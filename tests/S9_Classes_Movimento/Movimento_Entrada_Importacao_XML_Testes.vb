@@ -1,0 +1,66 @@
+Imports System.IO
+Imports S9_Classes
+Imports Xunit
+
+Public Class Movimento_Entrada_Importacao_XML_Testes
+
+    Private Const Nota As String =
+        "<nfeProc xmlns=""http://www.portalfiscal.inf.br/nfe"" versao=""4.00""><NFe><infNFe Id=""NFe35240312345678000199550010000001231000001234"" versao=""4.00"">" &
+        "<ide><natOp>VENDA</natOp><mod>55</mod><serie>1</serie><nNF>123</nNF><dhEmi>2024-03-05T10:30:00-03:00</dhEmi></ide>" &
+        "<emit><CNPJ>12345678000199</CNPJ><xNome>Fornecedor</xNome><CRT>1</CRT></emit>" &
+        "<det nItem=""1""><prod><cProd>A1</cProd><cEAN>7891234567895</cEAN><xProd>Caneta</xProd><CFOP>5102</CFOP><uCom>CX</uCom><qCom>2.0000</qCom><vUnCom>30.00</vUnCom><vProd>60.00</vProd><vDesc>6.00</vDesc></prod>" &
+        "<imposto><ICMS><ICMSSN102><orig>0</orig><CSOSN>102</CSOSN></ICMSSN102></ICMS><PIS><PISOutr><CST>49</CST></PISOutr></PIS></imposto></det>" &
+        "<det nItem=""2""><prod><cProd>S1</cProd><xProd>Montagem</xProd><CFOP>5933</CFOP><uCom>UN</uCom><qCom>1</qCom><vUnCom>15</vUnCom><vProd>15</vProd></prod>" &
+        "<imposto><ISSQN><vBC>15</vBC><vAliq>2</vAliq><vISSQN>0.30</vISSQN></ISSQN></imposto></det>" &
+        "<total><ICMSTot><vProd>75.00</vProd><vDesc>6.00</vDesc><vNF>69.00</vNF></ICMSTot></total>" &
+        "<cobr><dup><nDup>001</nDup><dVenc>2024-04-05</dVenc><vDup>69.00</vDup></dup></cobr>" &
+        "</infNFe></NFe><protNFe><infProt><chNFe>35240312345678000199550010000001231000001234</chNFe><nProt>135240000000001</nProt></infProt></protNFe></nfeProc>"
+
+    <Fact>
+    Public Sub Le_Nota_Itens_Impostos_E_Protocolo()
+        Dim Lida = nfeProc.Ler(New StringReader(Nota))
+        Dim Inf = Lida.NFe.infNFe
+        Assert.Equal("35240312345678000199550010000001231000001234", Inf.Chave)
+        Assert.Equal(#2024-03-05 10:30:00#, Inf.ide.Data_Emissao.Value.AddHours(0))
+        Assert.Equal(2, Inf.det.Count)
+        Assert.Equal(2D, Inf.det(0).prod.qCom)
+        Assert.Equal("102", Inf.det(0).imposto.ICMS.Grupo.CSOSN)
+        Assert.NotNull(Inf.det(0).imposto.ICMS.ICMSSN102)
+        Assert.NotNull(Inf.det(1).imposto.ISSQN)
+        Assert.Equal(69D, Inf.total.ICMSTot.vNF)
+        Assert.Equal(69D, Inf.cobr.dup.Single.vDup)
+        Assert.Equal("135240000000001", Lida.protNFe.infProt.nProt)
+
+        Dim Sem_Protocolo = Nota.Substring(Nota.IndexOf("<NFe>")).Replace("<NFe>", "<NFe xmlns=""http://www.portalfiscal.inf.br/nfe"">")
+        Sem_Protocolo = Sem_Protocolo.Substring(0, Sem_Protocolo.IndexOf("<protNFe>"))
+        Assert.Equal(2, nfeProc.Ler(New StringReader(Sem_Protocolo)).NFe.infNFe.det.Count)
+        Assert.Throws(Of InvalidDataException)(Function() nfeProc.Ler(New StringReader("<outro/>")))
+    End Sub
+
+    <Fact>
+    Public Sub Item_Importado_Toma_Preco_Desconto_CFOP_E_Impostos_Da_Nota()
+        Dim Det = nfeProc.Ler(New StringReader(Nota)).NFe.infNFe.det(0)
+        Dim Item As New Movimento_Item_Importacao_XML
+        Item.Quantidade = 12
+        Classe_Importacao_XML.Preencher_Item(Item, Det, 24, True)
+        Assert.Equal(2.5D, Item.Preco_Unitario)
+        Assert.Equal(3D, Item.Linha_Banco_Dados.Desconto_Valor)
+        Assert.Equal("1102", Item.Linha_Banco_Dados.CFOP_NF)
+        Assert.Equal("102", Item.Linha_Banco_Dados.ICMS_CST_CSOSN)
+        Assert.Equal("49", Item.Linha_Banco_Dados.PIS_COFINS_CST)
+    End Sub
+
+    <Fact>
+    Public Sub Regras_De_CFOP_Casas_E_Regime_Do_ICMS()
+        Assert.Equal("1102", Classe_Importacao_XML.CFOP_Entrada("5102"))
+        Assert.Equal("2405", Classe_Importacao_XML.CFOP_Entrada("6.405"))
+        Assert.Equal("3101", Classe_Importacao_XML.CFOP_Entrada("7101"))
+        Assert.Equal(2, Classe_Importacao_XML.Casas_Decimais(1.25D))
+        Assert.Equal(0, Classe_Importacao_XML.Casas_Decimais(3.0D))
+        Assert.Equal("102", Classe_Importacao_XML.Codigo_ICMS_Do_Regime("102", True))
+        Assert.Equal("", Classe_Importacao_XML.Codigo_ICMS_Do_Regime("00", True))
+        Assert.Equal("", Classe_Importacao_XML.Codigo_ICMS_Do_Regime("102", False))
+        Assert.Equal("60", Classe_Importacao_XML.Codigo_ICMS_Do_Regime("60", False))
+    End Sub
+
+End Class
