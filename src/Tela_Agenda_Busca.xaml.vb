@@ -33,6 +33,22 @@ Partial Public Class DockableScreen
 
 #End Region
 
+	''' <summary>A new search by the text, or the next or previous page of the last one.</summary>
+	Private Sub Pesquisar(Texto As String, Avancar As Boolean, Voltar As Boolean)
+		If Avancar Then
+			_Controlador_Agenda.Proxima_Pagina()
+		ElseIf Voltar Then
+			_Controlador_Agenda.Pagina_Anterior()
+		Else
+			_Controlador_Agenda.Pesquisar(Texto)
+		End If
+	End Sub
+
+	''' <summary>Reads the user's recent searches of this screen into their list.</summary>
+	Private Sub Busca_Ultimos()
+		_Ultimos_Acessos.Pesquisar()
+	End Sub
+
 #Region "Toobar"
 	Private Sub Botao_Avanca_Pagina_Click() Handles Botao_Avanca_Pagina.Click
 		Pesquisar("", True, False)
