@@ -132,6 +132,8 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Fretes de Transportadoras", "Relatorio_Frete", Function() New Tela_Rel_Frete)
         Entrada(SubMenu_Relatorios, "Fretes Próprios", "Relatorio_Frete_Proprio", Function() New Tela_Rel_Frete_Proprio)
         Entrada(SubMenu_Relatorios, "Cheques Devolvidos a Receber", "Relatorio_Cheques_Devolvidos", Function() New Tela_Rel_Contas_Receber_Devolvidos_Receber)
+        Entrada(SubMenu_Relatorios, "Cheques e Parcelas Descontados", "Relatorio_Cheques_Descontados", Function() New Tela_Rel_Faturas_Cheques_Descontados)
+        Entrada(SubMenu_Relatorios, "Cheques Custodiados", "Relatorio_Cheques_Custodiados", Function() New Tela_Rel_Faturas_Cheques_Descontados(True))
         Entrada(SubMenu_Relatorios, "Vendas por Tipo de Recebimento", "Relatorio_Vendas_Tipo_Recebimento", Function() New Tela_Rel_Vendas_Tipo_Recebimento)
         Entrada(SubMenu_Relatorios, "CF-e Emitidos (SAT)", "Relatorio_SAT_CFe_Emitidos", Function() New Tela_Relatorio_SAT_CFe_Emitidos)
         Entrada(SubMenu_Relatorios, "Comparativo de Vendas entre Filiais", "Relatorio_Comparativo_Vendas", Function() New Tela_Rel_Comparativo_Vendas)
