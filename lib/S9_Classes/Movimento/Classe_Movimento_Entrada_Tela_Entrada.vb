@@ -41,6 +41,24 @@ Public Class Classe_Movimento_Entrada_Tela_Entrada
         End Get
     End Property
 
+    Private _Controlador_Formas_Recebimento_Pagamento_Frete As Classe_Formas_Recebimento_Pagamento_v2
+
+    ''' <summary>
+    ''' The payment of the freight paid apart from the purchase (Linha.Frete_Valor_Separado_Somado):
+    ''' a payable to the carrier of the delivery, kept apart from the purchase's own payment.
+    ''' </summary>
+    Public ReadOnly Property Controlador_Formas_Recebimento_Pagamento_Frete As Classe_Formas_Recebimento_Pagamento_v2
+        Get
+            If _Controlador_Formas_Recebimento_Pagamento_Frete Is Nothing Then
+                Dim Transportadora = If(Controlador_Movimento_Entrega.Linha Is Nothing, 0, Controlador_Movimento_Entrega.Linha.Ordem_Transportadora)
+                _Controlador_Formas_Recebimento_Pagamento_Frete = New Classe_Formas_Recebimento_Pagamento_v2(
+                    Financeiro.Pagar_Receber.Pagar, Financeiro.Tela_De_Origem.Entradas, Transportadora,
+                    If(Linha Is Nothing, 0, Linha.Ordem_Filial), If(Linha Is Nothing, 0D, Linha.Frete_Valor_Separado_Somado))
+            End If
+            Return _Controlador_Formas_Recebimento_Pagamento_Frete
+        End Get
+    End Property
+
     Public Overrides ReadOnly Property Entrada_Saida_Enum As Tipos_Operacao
         Get
             Return Tipos_Operacao.Entrada
