@@ -40,7 +40,7 @@ Partial Public Class AccountEntryScreen
             ' If Apagar_Linha throws, nothing is logged and the search list is left untouched.
             ' Only the error dialog appears.
             Controlador.Apagar_Linha()
-            Log.Escrever(Modulo.Financeiro, If(_Tela_Enum = Tela_Origem_Logs.Contas_Tipos, Telas.Contas_Receber, Telas.Contas_Pagar), Acao_INTERMEDIARIO.Apagar, Texto_Banco)
+            Log.Escrever(Modulo.Financeiro, If(_Tela_Enum = Tela_Origem_Logs.Contas_Tipos, S9_Classe_Dados.Util.Log.[Enum].Telas.Contas_Receber, S9_Classe_Dados.Util.Log.[Enum].Telas.Contas_Pagar), Acao_INTERMEDIARIO.Apagar, Texto_Banco)
             Grava_Log("Apagou registro: " & Texto_Log_Apagar, S9_Utilitarios_Dados.Funcoes_Util_Dados.Tipo_Log.Apagado)
             Controlador.Nova_Linha()
             ' The deleted entry is dropped from the search results only when a grid row is

@@ -61,7 +61,7 @@ Public Class Tela_Contas_Pagar_Receber_Lancamento_Cancelar_Conta
                       Tela_Pai.Controlador.Detalhe_Cli_For.Valor_Chave & ". Valor: " & Tela_Pai.Controlador.Linha.Valor_Base
             ' The log is written only after Cancelar_Conta succeeds. On any exception the panel
             ' stays open.
-            Escrever(Modulo.Financeiro, If(Tela_Pai.Tela_Enum = Tela_Origem_Logs.Contas_Tipos, Telas.Contas_Receber, Telas.Contas_Pagar), Acao_INTERMEDIARIO.Apagar, Log)
+            Escrever(Modulo.Financeiro, If(Tela_Pai.Tela_Enum = Tela_Origem_Logs.Contas_Tipos, S9_Classe_Dados.Util.Log.[Enum].Telas.Contas_Receber, S9_Classe_Dados.Util.Log.[Enum].Telas.Contas_Pagar), Acao_INTERMEDIARIO.Apagar, Log)
 
             Ocultar_Tela(Me, 300, 0, True, Sub() Tela_Pai.B_Novo.Focus(), False, Nothing)
 
