@@ -73,11 +73,11 @@ Public Class Movimento_Saida_Testes
 
         Classe_Movimento.Marcar_Estoque_Efetivado(Venda, {Item}, True)
         Assert.Equal(-3D, Saldo())
-        Assert.Equal(1D, Venda.Efetivado_Estoque)
+        Assert.True(Venda.Efetivado_Estoque)
 
         Classe_Movimento.Marcar_Estoque_Efetivado(Venda, {Item}, False)
         Assert.Equal(0D, Saldo())
-        Assert.Equal(0D, Venda.Efetivado_Estoque)
+        Assert.False(Venda.Efetivado_Estoque)
     End Sub
 
     Private Shared Function Movimento_Item_Estoque(Estoque As Func(Of Integer, Decimal), ParamArray Itens() As Movimento_Item) As String

@@ -237,12 +237,12 @@ Public Class Movimento
         End Set
     End Property
 
-    Private _Desefetivado_Estoque As Decimal
-    Public Property Desefetivado_Estoque As Decimal
+    Private _Desefetivado_Estoque As Boolean
+    Public Property Desefetivado_Estoque As Boolean
         Get
             Return _Desefetivado_Estoque
         End Get
-        Set(value As Decimal)
+        Set(value As Boolean)
             SetProperty(_Desefetivado_Estoque, value)
         End Set
     End Property
@@ -287,12 +287,12 @@ Public Class Movimento
         End Set
     End Property
 
-    Private _Efetivado_Estoque As Decimal?
-    Public Property Efetivado_Estoque As Decimal?
+    Private _Efetivado_Estoque As Boolean?
+    Public Property Efetivado_Estoque As Boolean?
         Get
             Return _Efetivado_Estoque
         End Get
-        Set(value As Decimal?)
+        Set(value As Boolean?)
             SetProperty(_Efetivado_Estoque, value)
         End Set
     End Property

@@ -829,7 +829,7 @@ Public MustInherit Class Classe_Movimento
     Private Sub Verifica_Movimento_Nao_Efetivado()
         If Linha Is Nothing Then Exit Sub
         Dim Financeiro = If(String.IsNullOrEmpty(Linha.Efetivado_Financeiro), "False", Linha.Efetivado_Financeiro)
-        If Linha.Efetivado_Estoque.GetValueOrDefault <> 0 OrElse CBool(Financeiro) Then
+        If Linha.Efetivado_Estoque.GetValueOrDefault OrElse CBool(Financeiro) Then
             Throw New S9_Excecao.Excecoes.Movimento.Movimentacao_Ja_Efetivada("A " & Entrada_Saida_Minusculo & " já foi efetivada; os itens não podem ser alterados.")
         End If
     End Sub
@@ -1157,7 +1157,7 @@ Public MustInherit Class Classe_Movimento
         For Each Item In Itens
             Item.Linha_Banco_Dados.Estoque_Efetivado = If(Efetivar, Item.Quantidade, 0D)
         Next
-        Movimento.Efetivado_Estoque = If(Efetivar, 1D, 0D)
+        Movimento.Efetivado_Estoque = Efetivar
     End Sub
 #End Region
 
