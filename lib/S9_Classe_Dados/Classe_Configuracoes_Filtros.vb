@@ -1,3 +1,4 @@
+Imports System.Runtime.CompilerServices
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
@@ -35,6 +36,22 @@ Public Class Classe_Configuracoes_Filtros
         For Each Linha_Campo In Consulta.ToList()
             If Not Lista.Contains(Linha_Campo) Then Lista.Add(Linha_Campo)
         Next
+    End Sub
+
+    ''' <summary>The branch or user order of an environment instance (0 when there is none).</summary>
+    Protected Shared Function Ordem_De(Instancia As Object) As Integer
+        If Instancia Is Nothing Then Return 0
+        Return CInt(Instancia.Ordem)
+    End Function
+
+    ''' <summary>The stored value of the calling property's field, or Padrao.</summary>
+    Protected Function Ler(Of T)(Padrao As T, <CallerMemberName> Optional Campo As String = Nothing) As T
+        Return Valor_Campo_Tipado(Campo, Padrao)
+    End Function
+
+    ''' <summary>Keeps the value of the calling property's field.</summary>
+    Protected Sub Gravar(Valor As Object, <CallerMemberName> Optional Campo As String = Nothing)
+        Valor_Campo(Campo) = Valor
     End Sub
 
     Private Function Linha_Do_Campo(Campo As String) As Configuracoes_Filtros

@@ -39,25 +39,12 @@ Public Class Classe_Configuracoes_Filtros_Movimento
         Carregar_Detalhes()
     End Sub
 
-    Private Shared Function Ordem_De(Instancia As Object) As Integer
-        If Instancia Is Nothing Then Return 0
-        Return CInt(Instancia.Ordem)
-    End Function
-
-    Private Function Ler(Of T)(Padrao As T, <CallerMemberName> Optional Campo As String = Nothing) As T
-        Return Valor_Campo_Tipado(Campo, Padrao)
-    End Function
-
     Private Function Ler_Data(<CallerMemberName> Optional Campo As String = Nothing) As Date?
         Dim Valor = Valor_Campo(Campo)
         Dim Data As Date
         If Valor Is Nothing OrElse Not Date.TryParse(CStr(Valor), Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, Data) Then Return Nothing
         Return Data
     End Function
-
-    Private Sub Gravar(Valor As Object, <CallerMemberName> Optional Campo As String = Nothing)
-        Valor_Campo(Campo) = Valor
-    End Sub
 
     Private Function Detalhes() As Dictionary(Of String, Detalhes_Sub_Tabela)
         Return New Dictionary(Of String, Detalhes_Sub_Tabela) From {

@@ -20,19 +20,6 @@ Public Class Classe_Configuracoes_Filtros_Transferencia
         If Ordem = 0 Then Detalhe_Usuario_Confirmou.Inicializar() Else Detalhe_Usuario_Confirmou.Valor_Salvar = Ordem
     End Sub
 
-    Private Shared Function Ordem_De(Instancia As Object) As Integer
-        If Instancia Is Nothing Then Return 0
-        Return CInt(Instancia.Ordem)
-    End Function
-
-    Private Function Ler(Of T)(Padrao As T, <CallerMemberName> Optional Campo As String = Nothing) As T
-        Return Valor_Campo_Tipado(Campo, Padrao)
-    End Function
-
-    Private Sub Gravar(Valor As Object, <CallerMemberName> Optional Campo As String = Nothing)
-        Valor_Campo(Campo) = Valor
-    End Sub
-
     ''' <summary>Effected transfers are listed.</summary>
     Public Property Situacao_Concluida As Boolean
         Get
