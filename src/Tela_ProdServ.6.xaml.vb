@@ -270,11 +270,11 @@ Partial Public Class Tela_ProdServ
             Slider_Menu.Habilita_Desabilita_Items(True, Nothing)
 
             ' These tabs hold product-only data, so they stay disabled for services.
-            Slider_Menu.Retorna_Item(Of SerialLotTab)(Nothing).IsEnabled = Not _Servico
-            Slider_Menu.Retorna_Item(Of ComponentsTab)(Nothing).IsEnabled = Not _Servico
+            Slider_Menu.Retorna_Item(Of ProdServLocalizacaoPanel)(Nothing).IsEnabled = Not _Servico
+            Slider_Menu.Retorna_Item(Of ProductFractionView)(Nothing).IsEnabled = Not _Servico
             Slider_Menu.Retorna_Item(Of MinIdealStockControl)(Nothing).IsEnabled = Not _Servico
             Slider_Menu.Retorna_Item(Of ProdServAuditScreen)(Nothing).IsEnabled = Not _Servico
-            Slider_Menu.Retorna_Item(Of ProductAttributesTab)(Nothing).IsEnabled = Not _Servico
+            Slider_Menu.Retorna_Item(Of IndustryPanel)(Nothing).IsEnabled = Not _Servico
             Slider_Menu.Retorna_Item(Of ProductPhotosControl)(Nothing).IsEnabled = Not _Servico
 
             'Volta primeira aba caso esteja desabilitada.

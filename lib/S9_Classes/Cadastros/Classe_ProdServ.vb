@@ -711,6 +711,42 @@ Public Class Classe_ProdServ
     End Property
 #End Region
 
+#Region "Preco"
+    ''' <summary>
+    ''' Finds the product's price in the price table into Controlador_Precos.Preco_Buscado: with Considerar_Promocao, the
+    ''' price of a promotion of the table in the current branch running today wins. Exigir_Preco: a product without a
+    ''' price in the table is refused.
+    ''' </summary>
+    Public Sub Buscar_Preco(Ordem_Prod_Serv As Integer, Ordem_Tabela_Preco As Integer, Optional Considerar_Promocao As Boolean = False, Optional Exigir_Preco As Boolean = False)
+        Dim Preco As Decimal? = Nothing
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            If Considerar_Promocao Then
+                Dim Filial = Ambiente.Filial_Atual.Instancia.Ordem
+                Dim Hoje = Date.Today
+                Preco = Contexto.Set(Of Prod_Serv_Promocao)().Where(Function(P) P.Ordem_Prod_Serv = Ordem_Prod_Serv AndAlso P.Ordem_Tabela_Preco = Ordem_Tabela_Preco AndAlso P.Ordem_Filial = Filial AndAlso
+                                                                         (P.Data_Inicial Is Nothing OrElse P.Data_Inicial <= Hoje) AndAlso (P.Data_Final Is Nothing OrElse P.Data_Final >= Hoje)).
+                                                                Select(Function(P) CType(P.Preco, Decimal?)).FirstOrDefault()
+            End If
+            If Not Preco.HasValue Then
+                Preco = Contexto.Set(Of Prod_Serv_Precos)().Where(Function(P) P.Ordem_Prod_Serv = Ordem_Prod_Serv AndAlso P.Ordem_Tabela_Preco = Ordem_Tabela_Preco).
+                                                           Select(Function(P) CType(P.Preco, Decimal?)).FirstOrDefault()
+            End If
+        End Using
+        If Exigir_Preco AndAlso Not Preco.HasValue Then Throw New Exception("O produto não tem preço na tabela de preço informada.")
+        Controlador_Precos.Preco_Buscado = Preco.GetValueOrDefault()
+    End Sub
+
+    ''' <summary>
+    ''' Whether the register works with the normal manufacture of the industry: the Corporate edition with the industry
+    ''' tab allowed to the user (a composite product is then made of its components when it moves).
+    ''' </summary>
+    Public ReadOnly Property Ind_Fab_Normal As Boolean
+        Get
+            Return Ambiente.Seguranca.Habilita_Corporate AndAlso Controlador_Permissoes.ABA_INDUSTRIA
+        End Get
+    End Property
+#End Region
+
 #Region "Faixas de quantidade"
     Private _Controlador_Precos_Faixa_Qtde As Classe_ProdServ_Precos_Faixa_Qtde
 

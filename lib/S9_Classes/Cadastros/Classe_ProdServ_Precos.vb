@@ -18,6 +18,9 @@ Public Class Classe_ProdServ_Precos
 
     Public Property Ordem_Prod_Serv As Integer
 
+    ''' <summary>The price found by Classe_ProdServ.Buscar_Preco.</summary>
+    Public Property Preco_Buscado As Decimal
+
     ''' <summary>
     ''' Lists every price table with the product's price in it (0 when it has none); Atualizar reads them again even when
     ''' already listed.
