@@ -1002,4 +1002,11 @@ Public Class Movimento
     <System.ComponentModel.DataAnnotations.Schema.NotMapped>
     Public Property Ordem_Comissionado As Integer
 
+    ''' <summary>
+    ''' The spreading of the movement's new discount or surcharge over its items, kept with the
+    ''' movement while it is edited (its controller fills it; it lists the items' shares).
+    ''' </summary>
+    <System.ComponentModel.DataAnnotations.Schema.NotMapped>
+    Public Property Detalhe_Descontos_Sobre_Itens As Object
+
 End Class

@@ -304,6 +304,9 @@ Public MustInherit Class Classe_Movimento
                                    _Tipo_Tela = S9_Ambiente.Enumerador.Movimento.Telas.Telas_Movimento.Tela_Saida_NFCe_Fiscal,
                                    S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFCe, S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe)
                 _Controlador_Movimento_NFe = New Classe_Movimento_NFe(Me, Documento)
+                ' The screen hears the note's errors and its request for the exit date through the movement.
+                AddHandler _Controlador_Movimento_NFe.Erro, Sub(ex) RaiseEvent NFe_Ocorreu_Erro(ex)
+                AddHandler _Controlador_Movimento_NFe.Chama_Tela_Data_Saida, Sub() RaiseEvent Chama_Tela_Data_Saida_NFe()
             End If
             Return _Controlador_Movimento_NFe
         End Get
@@ -561,6 +564,7 @@ Public MustInherit Class Classe_Movimento
             If MyBase.Linha IsNot Nothing Then RemoveHandler MyBase.Linha.PropertyChanged, AddressOf Linha_Alterada
             MyBase.Linha = value
             If value IsNot Nothing Then AddHandler value.PropertyChanged, AddressOf Linha_Alterada
+            If value IsNot Nothing AndAlso value.Detalhe_Descontos_Sobre_Itens Is Nothing Then value.Detalhe_Descontos_Sobre_Itens = New Classe_Movimento_Descontos_Sobre_Itens(Me)
         End Set
     End Property
 
@@ -1178,6 +1182,213 @@ Public MustInherit Class Classe_Movimento
             End If
         End If
         Return Texto
+    End Function
+
+#End Region
+
+#Region "Tela de movimento"
+
+    ''' <summary>The movement's electronic note met an error (Controlador_Movimento_NFe.Erro): the screen shows it.</summary>
+    Public Event NFe_Ocorreu_Erro(ex As Exception)
+
+    ''' <summary>The note being sent has no exit date yet (Controlador_Movimento_NFe.Chama_Tela_Data_Saida): the screen asks for it.</summary>
+    Public Event Chama_Tela_Data_Saida_NFe()
+
+    ''' <summary>
+    ''' Set by the consignment settlement when the movement is one it generated: only then may the
+    ''' movement be written with a consignment or return operation.
+    ''' </summary>
+    Public Property Retorna_Se_Gerado_Pela_Consignacao As Boolean
+
+    ''' <summary>The customer (sale) or supplier (purchase) row of the movement.</summary>
+    Public ReadOnly Property Cli_For As Cli_For
+        Get
+            Return Controlador_Cli_For.Linha
+        End Get
+    End Property
+
+    ''' <summary>Writes the movement once the exit date the note asked for was given (the screen's date dialog).</summary>
+    Public Sub Continuar_Gravacao()
+        Gravar_Linha()
+    End Sub
+
+    ''' <summary>
+    ''' Writes the movement with its items and tells the result through Retorno instead of throwing;
+    ''' with Recarregar the written movement is read again (the screen shows it as stored).
+    ''' </summary>
+    Public Sub Gravar(Retorno As Classe_Retorno, Recarregar As Boolean)
+        Try
+            Gravar()
+            If Recarregar Then Selecionar(Linha.Ordem)
+        Catch ex As Exception
+            Retorno.Erro = ex
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Reads the movement to edit: by its key with Usar_Ordem, else by its number (Sequencia) in the
+    ''' current branch. The item whose code is Procura_Codigo (when given) becomes the current item.
+    ''' Somente_Leitura reads it without taking it from another employee (Controlador_Checkout).
+    ''' </summary>
+    Public Function Editar_Ordem(Valor_Localizar As Object, Volta_Primeira_Aba As Boolean, Somente_Leitura As Boolean, Procura_Codigo As Object,
+                                 Novo_Contexto As Boolean, Optional Limpar_Antes As Boolean = True, Optional Usar_Ordem As Boolean = False) As Task(Of Boolean)
+        Dim Valor As Long
+        If Valor_Localizar Is Nothing OrElse Not Long.TryParse(Valor_Localizar.ToString(), Valor) OrElse Valor = 0 Then Return Task.FromResult(False)
+        If Limpar_Antes Then Controlador_Itens.Inicia_Lista_Editavel()
+        Dim Achou = Acha1(Valor, Novo_Contexto, Not Usar_Ordem)
+        If Not Achou Then Return Task.FromResult(False)
+        If Somente_Leitura Then Controlador_Checkout.Fechou_Movimento(Linha.Ordem)
+        Dim Codigo = If(Procura_Codigo, "").ToString()
+        If Codigo <> "" AndAlso Codigo <> "0" Then
+            Dim Item = Controlador_Itens.Lista_Sem_Excluidos.FirstOrDefault(Function(I) I.Linha_Banco_Dados.Codigo = Codigo)
+            If Item IsNot Nothing Then Controlador_Itens.Linha = Item
+        End If
+        Return Task.FromResult(True)
+    End Function
+
+    ''' <summary>
+    ''' Gives the items the prices of the movement's price table (Linha.Ordem_Tabela_Preco) when
+    ''' Puxa_Preco_Tabela. Refused (False) once the movement has received payment: its prices can no
+    ''' longer change.
+    ''' </summary>
+    Public Function Atualizar_Precos_Verificando_S9Pay(Puxa_Preco_Tabela As Boolean) As Task(Of Boolean)
+        If Linha Is Nothing Then Return Task.FromResult(False)
+        If Linha.Total_Recebido <> 0 Then Return Task.FromResult(False)
+        If Puxa_Preco_Tabela Then
+            Aplicar_Tabela_Preco(Linha.Ordem_Tabela_Preco)
+            Calcula_Campos_Totalizadores(Nothing)
+        End If
+        Return Task.FromResult(True)
+    End Function
+
+    ''' <summary>The stock effect still to be written for an item (Nothing for a service, a deleted item or one already effected).</summary>
+    Public Function Estoque_Det_De_Item(Item As Movimento_Item) As Estoque_Det
+        If Item Is Nothing OrElse Item.Linha_Banco_Dados.Linha_Excluida OrElse Not Item.Linha_Banco_Dados.Ordem_Prod_Serv.HasValue Then Return Nothing
+        If Item.Linha_Banco_Dados.Tipo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Tipos_Prod_Serv.Servico)) Then Return Nothing
+        If Item.Linha_Banco_Dados.Estoque_Efetivado <> 0 Then Return Nothing
+        Return New Estoque_Det(Me, Item)
+    End Function
+
+    Private _Controlador_Vendedores_Comissoes As Classe_Movimento_Vendedores_Comissoes
+
+    ''' <summary>The sellers' commissions of the movement's items.</summary>
+    Public ReadOnly Property Controlador_Vendedores_Comissoes As Classe_Movimento_Vendedores_Comissoes
+        Get
+            If _Controlador_Vendedores_Comissoes Is Nothing Then _Controlador_Vendedores_Comissoes = New Classe_Movimento_Vendedores_Comissoes(Me)
+            Return _Controlador_Vendedores_Comissoes
+        End Get
+    End Property
+
+    Private _Controlador_Seguradora_Representante As Classe_Movimento_Seguradora_Representante
+
+    ''' <summary>The insurance company the sale is represented for (Linha.Companhia_Seguradora, its code).</summary>
+    Public ReadOnly Property Controlador_Seguradora_Representante As Classe_Movimento_Seguradora_Representante
+        Get
+            If _Controlador_Seguradora_Representante Is Nothing Then _Controlador_Seguradora_Representante = New Classe_Movimento_Seguradora_Representante
+            Return _Controlador_Seguradora_Representante
+        End Get
+    End Property
+
+    Private _Controlador_Tipo_Transacao_Nfe As Classe_Movimento_Tipo_Transacao_NFe
+
+    ''' <summary>The check of the movement's note against its operation before writing.</summary>
+    Public ReadOnly Property Controlador_Tipo_Transacao_Nfe As Classe_Movimento_Tipo_Transacao_NFe
+        Get
+            If _Controlador_Tipo_Transacao_Nfe Is Nothing Then _Controlador_Tipo_Transacao_Nfe = New Classe_Movimento_Tipo_Transacao_NFe(Me)
+            Return _Controlador_Tipo_Transacao_Nfe
+        End Get
+    End Property
+
+#End Region
+
+#Region "Desconto e acréscimo sobre os itens"
+
+    Private _Controlador_Desconto_Itens As Classe_Movimento_Desconto_Itens
+
+    ''' <summary>The commission kept when a discount or surcharge is spread over the movement's items.</summary>
+    Public ReadOnly Property Controlador_Desconto_Itens As Classe_Movimento_Desconto_Itens
+        Get
+            If _Controlador_Desconto_Itens Is Nothing Then _Controlador_Desconto_Itens = New Classe_Movimento_Desconto_Itens
+            Return _Controlador_Desconto_Itens
+        End Get
+    End Property
+
+    ''' <summary>The spreading of the movement's new discount or surcharge over its items (Linha.Detalhe_Descontos_Sobre_Itens).</summary>
+    Public ReadOnly Property Descontos_Sobre_Itens As Classe_Movimento_Descontos_Sobre_Itens
+        Get
+            If Linha Is Nothing Then Return Nothing
+            Dim Detalhe = TryCast(Linha.Detalhe_Descontos_Sobre_Itens, Classe_Movimento_Descontos_Sobre_Itens)
+            If Detalhe Is Nothing Then
+                Detalhe = New Classe_Movimento_Descontos_Sobre_Itens(Me)
+                Linha.Detalhe_Descontos_Sobre_Itens = Detalhe
+            End If
+            Return Detalhe
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' A commission percentage after the movement's new discount or surcharge: when Recalcular (the
+    ''' discount grew or the surcharge fell) it falls in the proportion the movement's total falls;
+    ''' otherwise it stays.
+    ''' </summary>
+    Public Function Recalcula_Comissao(Percentual_Comissao As Decimal, Recalcular As Boolean) As Decimal
+        If Not Recalcular OrElse Descontos_Sobre_Itens.Novo Is Nothing Then Return Percentual_Comissao
+        Return Comissao_Proporcional(Percentual_Comissao, Descontos_Sobre_Itens.Total_Anterior, Descontos_Sobre_Itens.Total_Novo)
+    End Function
+
+    ''' <summary>The commission percentage falling in the proportion the total fell (the same when it did not).</summary>
+    Public Shared Function Comissao_Proporcional(Percentual_Comissao As Decimal, Total_Anterior As Decimal, Total_Novo As Decimal) As Decimal
+        If Total_Anterior <= 0 OrElse Total_Novo >= Total_Anterior Then Return Percentual_Comissao
+        Return Math.Round(Percentual_Comissao * Total_Novo / Total_Anterior, 2, MidpointRounding.AwayFromZero)
+    End Function
+
+    ''' <summary>
+    ''' Gives the movement the new discount (or surcharge) of the discount screen, for products,
+    ''' services and the whole, and totals it again.
+    ''' </summary>
+    Public Sub Aplica_Desconto()
+        Dim Novo = Descontos_Sobre_Itens.Novo
+        If Novo Is Nothing Then Exit Sub
+        Aplicar_Desconto_Acrescimo(Linha, Novo)
+        Calcula_Campos_Totalizadores(Nothing)
+        Movimento_Alterado = True
+    End Sub
+
+    ''' <summary>Writes the new discount or surcharge values (and percentages) on the movement's row.</summary>
+    Public Shared Sub Aplicar_Desconto_Acrescimo(Movimento As Movimento, Novo As Classe_Novos_Descontos_Acrescimos_Movimento)
+        With Movimento
+            If Novo.Acrescimo Then
+                .Acrescimo_Total_Prod = Novo.Novo_Desc_Acr_Valor_Prod
+                .Acrescimo_Total_Prod_Percentual = Novo.Novo_Desc_Acr_Percentual_Prod
+                .Acrescimo_Total_Serv = Novo.Novo_Desc_Acr_Valor_Serv
+                .Acrescimo_Total_Serv_Percentual = Novo.Novo_Desc_Acr_Percentual_Serv
+                .Acrescimo_Total_Geral = Novo.Novo_Desc_Acr_Valor_Geral
+                .Acrescimo_Total_Geral_Percentual = Novo.Novo_Desc_Acr_Percentual_Geral
+            Else
+                .Desconto_Total_Prod = Novo.Novo_Desc_Acr_Valor_Prod
+                .Desconto_Total_Prod_Percentual = Novo.Novo_Desc_Acr_Percentual_Prod
+                .Desconto_Total_Serv = Novo.Novo_Desc_Acr_Valor_Serv
+                .Desconto_Total_Serv_Percentual = Novo.Novo_Desc_Acr_Percentual_Serv
+                .Desconto_Total_Geral = Novo.Novo_Desc_Acr_Valor_Geral
+                .Desconto_Total_Geral_Percentual = Novo.Novo_Desc_Acr_Percentual_Geral
+            End If
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' Applies the new discount or surcharge and, on an entry (Recalcular_Custo), gives each item
+    ''' its final cost: its total less its share of the discount, plus its share of the surcharge
+    ''' (Preco_Final_Sem_Frete). Objeto_Evento is the screen that waits for it.
+    ''' </summary>
+    Public Function Recalcula_Itens_A_Partir_De_Desconto_Acrescimo(Entrada_Saida As Tipos_Operacao, Objeto_Evento As Object, Recalcular_Custo As Boolean) As Task
+        Aplica_Desconto()
+        If Recalcular_Custo AndAlso Entrada_Saida = Tipos_Operacao.Entrada Then
+            For Each Parte In Descontos_Sobre_Itens.Lista
+                Dim Item = Parte.Item.Linha_Banco_Dados
+                Item.Preco_Final_Sem_Frete = Parte.Item.Preco_Total_Com_Desconto - Parte.Desconto + Parte.Acrescimo
+            Next
+        End If
+        Return Task.CompletedTask
     End Function
 
 #End Region

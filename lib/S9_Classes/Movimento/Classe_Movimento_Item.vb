@@ -430,4 +430,27 @@ Public MustInherit Class Classe_Movimento_Item
     End Function
 #End Region
 
+#Region "Tela de movimento"
+    ''' <summary>Set by the screen before writing: of the receipt's kinds only the received one counts as chosen when the financial part is written.</summary>
+    Public Property Serializar_Financeiro_Exclusive_Or_Padrao As Boolean
+
+    Private _Tabela_Busca1 As S9_Utilitarios_Dados.Detalhes_Sub_Tabela(Of Tabelas_Preco)
+
+    ''' <summary>The price table new items get (Inicializa_Padroes_Linha), with its name.</summary>
+    Public ReadOnly Property Tabela_Busca1 As S9_Utilitarios_Dados.Detalhes_Sub_Tabela(Of Tabelas_Preco)
+        Get
+            If _Tabela_Busca1 Is Nothing Then _Tabela_Busca1 = New S9_Utilitarios_Dados.Detalhes_Sub_Tabela(Of Tabelas_Preco)(S9DbContext.Conexao, "Ordem", "Nome", "Ordem")
+            If Not Equals(_Tabela_Busca1.Valor_Salvar, CObj(_Padrao_Tabela_Preco)) Then _Tabela_Busca1.Valor_Salvar = _Padrao_Tabela_Preco
+            Return _Tabela_Busca1
+        End Get
+    End Property
+
+    ''' <summary>The product items not deleted whose stock is not yet effected (Classe_Movimento.Estoque_Det_De_Item).</summary>
+    Public ReadOnly Property Lista_Det As List(Of Movimento_Item)
+        Get
+            Return Lista_Produtos_Sem_Excluidos.Where(Function(I) I.Linha_Banco_Dados.Estoque_Efetivado = 0).ToList()
+        End Get
+    End Property
+#End Region
+
 End Class

@@ -1,0 +1,36 @@
+Imports S9_Classe_Dados
+
+''' <summary>
+''' The stock effect of one product item of a written movement (Classe_Movimento.Estoque_Det_De_Item):
+''' Salva makes the item count in the product's stock (its Estoque_Efetivado takes its quantity),
+''' in the database and in the movement's list. A product's stock is what the effected items bring
+''' in less what they take out (Classe_ProdServ_Estoque).
+''' </summary>
+Public Class Estoque_Det
+
+    Private ReadOnly _Movimento As Classe_Movimento
+    Private ReadOnly _Item As Movimento_Item
+
+    Public Sub New(Movimento As Classe_Movimento, Item As Movimento_Item)
+        _Movimento = Movimento
+        _Item = Item
+    End Sub
+
+    ''' <summary>Writes the item's stock effect; an item not yet written is written with its movement.</summary>
+    Public Sub Salva()
+        Dim Linha_Item = _Item.Linha_Banco_Dados
+        Linha_Item.Estoque_Efetivado = Linha_Item.Quantidade
+        If Linha_Item.Ordem = 0 Then
+            _Movimento.Gravar()
+            Exit Sub
+        End If
+        Dim Ordem = Linha_Item.Ordem
+        Using Contexto As New S9DbContext(S9DbContext.Conexao)
+            Dim Gravado = Contexto.Set(Of View_Movimento_Prod_Serv)().FirstOrDefault(Function(I) I.Ordem = Ordem)
+            If Gravado Is Nothing Then Exit Sub
+            Gravado.Estoque_Efetivado = Linha_Item.Quantidade
+            Contexto.SaveChanges()
+        End Using
+    End Sub
+
+End Class
