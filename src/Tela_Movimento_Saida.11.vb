@@ -11,7 +11,7 @@ Partial Public Class Tela_Movimento_Saida
         Await Me.Controlador_Movimento.Atualiza_Nota_Financeiro()
     End Function
 
-    Public Async Function Copiar_Saida_Operacao(Operacao As Operacao) As Task
+    Public Async Function Copiar_Saida_Operacao(Operacao As Operacoes) As Task
         If Operacao Is Nothing Then Return
 
         Dim Animacao As New Espera_Circular

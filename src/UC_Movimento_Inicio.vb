@@ -438,7 +438,7 @@ Partial Public MustInherit Class UC_Movimento_Inicio(Of Tipo_Linha As Movimento_
                            "Seu usuário não tem acesso a essa função.")
         Else
             Me.Verifica_Conexao_Base_Dados()
-            Me._Tela_Pai.Buscar_Movimento(Me._Tela_Pai.Tela_Raiz, Me.Tela_Em_Si, Me.B_Buscar, Me._Tela_Pai.Controlador_Movimento)
+            Me._Tela_Pai.Buscar_Movimento(Me._Tela_Pai.Tela_Raiz, Me.Tela_Em_Si, Me.B_Buscar, Me._Tela_Pai.Controlador_Movimento, False)
         End If
     End Sub
 
@@ -869,5 +869,155 @@ Partial Public MustInherit Class UC_Movimento_Inicio(Of Tipo_Linha As Movimento_
     ''' commission search shows.
     ''' </summary>
     Protected MustOverride Sub Configura_Filtro_Comissionado()
+
+#Region "Iniciar movimento"
+
+    ''' <summary>
+    ''' The operation is locked to the customer's when the settings demand the customer's default
+    ''' operation and the customer has one for the movement's direction.
+    ''' </summary>
+    Public ReadOnly Property Operacao_Bloqueada_Por_Cliente As Boolean
+        Get
+            If Me._Tela_Pai Is Nothing OrElse Not Me.Controlador_Movimento.Configuracoes_Movimento.EXIGE_OPERACAO_PADRAO_CLIENTE Then Return False
+            Dim Cli_For = Me.Controlador_Movimento.Controlador_Cli_For.Linha
+            If Cli_For Is Nothing Then Return False
+            If Me.Controlador_Movimento.Entrada_Saida_Enum = Enumerador.Tipos_Operacao.Entrada Then Return Cli_For.Ordem_Operacao_Padrao_Entrada <> 0
+            Return Cli_For.Ordem_Operacao_Padrao_Saida <> 0
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Fills the customer of the start: read by its key (or by its code when the key is 0) into the
+    ''' movement's customer and shown on screen; nothing found clears it.
+    ''' </summary>
+    Public Sub Seta_Cliente(ByVal Ordem As Long, Optional ByVal Codigo As Long = 0)
+        Dim Controlador_Cli_For = Me.Controlador_Movimento.Controlador_Cli_For
+        Dim Achou As Boolean
+        If Ordem <> 0 Then
+            Achou = Controlador_Cli_For.Acha1_Movimento_Ordem(CInt(Ordem))
+        ElseIf Codigo <> 0 Then
+            Achou = Controlador_Cli_For.Acha1_Movimento_Codigo(Codigo)
+        End If
+        If Not Achou Then
+            Controlador_Cli_For.Nova_Linha()
+            Me._Ordem_Cli_For = 0
+            Me.Codigo_Cli_For = ""
+            Me.Nome_Cli_For = ""
+            Exit Sub
+        End If
+        Me._Ordem_Cli_For = Controlador_Cli_For.Linha.Ordem
+        Me.Codigo_Cli_For = Controlador_Cli_For.Linha.Codigo.ToString()
+        Me.Nome_Cli_For = Controlador_Cli_For.Linha.Nome
+        Me.Terminou_Trocar_Cliente()
+    End Sub
+
+    ''' <summary>
+    ''' After the customer changed: tells the screen, announces the operation locks again and takes
+    ''' the customer's price table (when it has one) and default operation (when locked to it).
+    ''' </summary>
+    Private Sub Terminou_Trocar_Cliente()
+        Me.Envia_Trocou_Cliente()
+        Me.Envia_Propriedade_Alterada("Habilita_Operacao")
+        Me.Envia_Propriedade_Alterada("Operacao_Bloqueada_Por_Cliente")
+        Me.Envia_Propriedade_Alterada("Operacao_Bloqueada_Por_Configuracao")
+        Dim Cli_For = Me.Controlador_Movimento.Controlador_Cli_For.Linha
+        If Cli_For Is Nothing OrElse CStr(Cli_For.Ordem) <> CStr(Me._Ordem_Cli_For) Then Exit Sub
+        If Cli_For.Ordem_Tabelas_Preco <> 0 Then Me.Ordem_Tabela_Preco = Cli_For.Ordem_Tabelas_Preco
+        If Me.Operacao_Bloqueada_Por_Cliente Then
+            Me.Operacao_Cli_For = If(Me.Controlador_Movimento.Entrada_Saida_Enum = Enumerador.Tipos_Operacao.Entrada, Cli_For.Ordem_Operacao_Padrao_Entrada, Cli_For.Ordem_Operacao_Padrao_Saida)
+            If Me.Controlador_Movimento.Controlador_Operacoes.Acha1_Movimento_Ordem(Me.Operacao_Cli_For) Then
+                Me._Ordem_Operacao = Me.Operacao_Cli_For
+                Me.Codigo_Operacao = Me.Controlador_Movimento.Controlador_Operacoes.Linha.Codigo
+                Me.Nome_Operacao = Me.Controlador_Movimento.Controlador_Operacoes.Linha.Nome
+                Me.Tipo_Operacao = Me.Controlador_Movimento.Controlador_Operacoes.Linha.Tipo
+            End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' When the main database does not answer and an offline one is set, the program goes on
+    ''' offline (the movement's controllers switch to it). Once offline nothing switches back here.
+    ''' </summary>
+    Protected Overridable Sub Verifica_Conexao_Base_Dados()
+        If Ambiente.Sistema.Instancia.Utilizando_Base_Offline Then Exit Sub
+        If Me.Controlador_Movimento.Existe_Conexao(Ambiente.Banco_Dados.Conexao_Shop9) Then Exit Sub
+        If String.IsNullOrEmpty(Ambiente.Banco_Dados.Conexao_Shop9_Offline) Then Exit Sub
+        Ambiente.Sistema.Instancia.Utilizando_Base_Offline = True
+        Ambiente.Banco_Dados.Base_OffLine = True
+        Me.Controlador_Movimento.Trocar_Conexao_Controladores(Ambiente.Banco_Dados.Conexao_Shop9_Offline)
+    End Sub
+
+    ''' <summary>
+    ''' Starts a movement: the customer, operation, salesperson and price table shown must be chosen
+    ''' (the first missing one is marked and takes the focus), a blocked customer is refused, and the
+    ''' screen is told the choices (Novo_Movimento).
+    ''' </summary>
+    Protected Overridable Sub B_Nova_Click() Handles B_Nova.Click
+        If Me.Grid_Cliente.IsVisible AndAlso Val(Me._Ordem_Cli_For) = 0 Then
+            Me.Cliente.Mensagem_Erro = "Por favor, escolha o cliente."
+            Me.Cliente.Focus()
+            Exit Sub
+        End If
+        If Me.Grid_Operacao.IsVisible AndAlso Me._Ordem_Operacao = 0 Then
+            Me.Operacao.Mensagem_Erro = "Por favor, escolha a operação."
+            Me.Operacao.Focus()
+            Exit Sub
+        End If
+        If Me.Grid_Vendedor.IsVisible AndAlso Me._Ordem_Vendedor = 0 Then
+            Me.Vendedor.Mensagem_Erro = "Por favor, escolha o vendedor."
+            Me.Vendedor.Focus()
+            Exit Sub
+        End If
+        If Me.Grid_Tabela.IsVisible AndAlso Me.Tabela_Preco.SelectedIndex < 0 Then
+            Me.Tabela_Preco.Mensagem_Erro = "Por favor, escolha a tabela de preços."
+            Me.Tabela_Preco.Focus()
+            Exit Sub
+        End If
+
+        Dim Ordem_Cli_For = CInt(Val(Me._Ordem_Cli_For))
+        Dim Cli_For = Me.Controlador_Movimento.Controlador_Cli_For
+        If Ordem_Cli_For <> 0 AndAlso (Cli_For.Linha Is Nothing OrElse Cli_For.Linha.Ordem <> Ordem_Cli_For) Then Cli_For.Acha1_Movimento_Ordem(Ordem_Cli_For)
+        If Cli_For.Linha IsNot Nothing AndAlso Cli_For.Linha.Bloqueado Then
+            Dim Mensagem = String.Format("Atenção, esse {1} está bloqueado e não será possível gravar a {0}.", Me.Controlador_Movimento.Entrada_Saida_Minusculo, If(Me.Controlador_Movimento.Entrada_Saida_Enum = Enumerador.Tipos_Operacao.Entrada, "fornecedor", "cliente"))
+            Dialogo.Exibir(Me.Grid_Raiz, Me.Tela_Em_Si, "Atenção", Mensagem)
+            Me.Cliente.Mensagem_Erro = Mensagem
+            Exit Sub
+        End If
+
+        Dim Ordem_Caixa As Integer = 0
+        If Me.Detalhe_Caixa IsNot Nothing AndAlso IsNumeric(Me.Detalhe_Caixa.Valor_Salvar) Then Ordem_Caixa = CInt(Me.Detalhe_Caixa.Valor_Salvar)
+        Me.Envia_Novo_Movimento(Me._Ordem_Operacao, Ordem_Cli_For, Me._Ordem_Vendedor, CInt(Val(Me._Codigo_Vendedor)), Me._Nome_Vendedor,
+                                Me._Ordem_Tabela_Preco, Me.Tabela_Preco.Text, Me._Ordem_Vendedor_2, CInt(Val(Me._Codigo_Vendedor_2)), Me._Nome_Vendedor_2,
+                                Me._Ordem_Comissionado, CInt(Val(Me._Codigo_Comissionado)), Me._Nome_Comissionado, Ordem_Caixa)
+    End Sub
+
+    ''' <summary>
+    ''' Opens the movement of the number typed (of the current branch), when the user may find it
+    ''' (Validar_Permissao_Busca_Sequencia); otherwise says why.
+    ''' </summary>
+    Private Sub B_Ok_Seq_Click() Handles B_Ok_Seq.Click
+        Dim Sequencia As Integer
+        If Not Integer.TryParse(Me.Busca_Sequencia.Text, Sequencia) OrElse Sequencia <= 0 Then
+            Me.Busca_Sequencia.Focus()
+            Exit Sub
+        End If
+        Me.Verifica_Conexao_Base_Dados()
+        Try
+            Dim Tipo = CStr(Ex_Enumeradores.Ler_Codigo(Me.Controlador_Movimento.Entrada_Saida_Enum))
+            Dim Ordem_Filial = If(Ambiente.Filial_Atual.Instancia Is Nothing, 0, CInt(Ambiente.Filial_Atual.Instancia.Ordem))
+            Dim Ordem As Integer
+            Using Contexto As New S9DbContext(S9DbContext.Conexao)
+                Ordem = Contexto.Set(Of Movimento)().Where(Function(M) M.Sequencia = Sequencia AndAlso M.Tipo_Operacao = Tipo AndAlso (Ordem_Filial = 0 OrElse M.Ordem_Filial = Ordem_Filial)).
+                            Select(Function(M) M.Ordem).FirstOrDefault()
+                If Ordem = 0 Then Throw New Exception("Nenhuma " & Me.Controlador_Movimento.Entrada_Saida_Minusculo & " com a sequência " & Sequencia & ".")
+                Me.Validar_Permissao_Busca_Sequencia(Contexto, Ordem)
+            End Using
+            Me._Tela_Pai.Editar(Ordem, True, 0, True)
+        Catch ex As Exception
+            Dialogo.Exibir(Me.Grid_Raiz, Me.Tela_Em_Si, "Atenção", ex.Message)
+        End Try
+    End Sub
+
+#End Region
 
 End Class

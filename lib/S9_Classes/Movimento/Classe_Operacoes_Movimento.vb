@@ -8,8 +8,9 @@ Imports S9_Classe_Dados
 ''' </summary>
 Public Class Classe_Operacoes_Movimento
     Inherits S9Classe_Dados(Of Operacoes)
+    Implements IClasse_Dados_Busca_Simples
 
-    Private ReadOnly _Entrada_Saida As Tipos_Operacao
+    Private _Entrada_Saida As Tipos_Operacao
 
     Public Sub New()
         Me.New(Tipos_Operacao.Saida)
@@ -20,12 +21,36 @@ Public Class Classe_Operacoes_Movimento
         _Entrada_Saida = Entrada_Saida
     End Sub
 
-    ''' <summary>Whether the operations are of entry or of exit.</summary>
-    Public ReadOnly Property Operacao As Tipos_Operacao
+    ''' <summary>Whether the operations are of entry or of exit (the searches list both with any other value, e.g. Nulo).</summary>
+    Public Property Operacao As Tipos_Operacao
         Get
             Return _Entrada_Saida
         End Get
+        Set(value As Tipos_Operacao)
+            _Entrada_Saida = value
+        End Set
     End Property
+
+#Region "Pesquisa"
+    Private _Texto_Pesquisa As String = ""
+
+    ''' <summary>Searches the operations of the direction whose name or code holds the text.</summary>
+    Public Overloads Sub Pesquisar(Texto As String) Implements IClasse_Dados_Busca_Simples.Pesquisar
+        _Texto_Pesquisa = If(Texto, "").Trim()
+        MyBase.Pesquisar()
+    End Sub
+
+    Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
+        Dim Consulta = Contexto_Pesquisa.Set(Of Operacoes)().AsQueryable()
+        If _Entrada_Saida = Tipos_Operacao.Saida OrElse _Entrada_Saida = Tipos_Operacao.Entrada Then
+            Dim Codigo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(_Entrada_Saida))
+            Consulta = Consulta.Where(Function(O) O.Entrada_Saida = Codigo)
+        End If
+        Dim Texto = _Texto_Pesquisa
+        If Texto <> "" Then Consulta = Consulta.Where(Function(O) O.Nome.Contains(Texto) OrElse O.Codigo = Texto)
+        Return Consulta.OrderBy(Function(O) O.Nome).ThenBy(Function(O) O.Ordem)
+    End Function
+#End Region
 
     ''' <summary>
     ''' Reads the operation of the given key into Linha, when it is of the movement's direction.
