@@ -45,11 +45,16 @@ Public Class UC_Movimento_Pedido_Compra_Recebimento_Parcial
 #Region "Funções"
 
     Private Async Sub Alterar_Quantidade_Prod_Serv(ByVal Tipo As S9_Classes.Classe_Movimento_Pedido_Compra_Recebimento_Parcial.Atribuir_Quantidade_Pedido_Compra)
-
+        Controlador.Atribuir_Quantidade(Tipo)
     End Sub
 
     Private Async Sub Confirmar_Recebimento_Parcial()
-
+        Try
+            Dim Retorno = Controlador.Confirmar()
+            RaiseEvent Confirmou_Recebimento_Parcial(Retorno.Item1, Retorno.Item2)
+        Catch ex As Exception
+            S9_Funcoes.Dialogo.Exibir(Tela_Raiz_Pedido_Compra_Entrega, Tela_Em_Si_Pedido_Compra_Entrega, "Atenção", ex.Message, , , , , , , B_Confirmar)
+        End Try
     End Sub
 
 #End Region

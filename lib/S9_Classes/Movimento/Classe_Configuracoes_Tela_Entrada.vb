@@ -21,4 +21,14 @@ Public Class Classe_Configuracoes_Tela_Entrada
         End Set
     End Property
 
+    ''' <summary>Whether the screen is cleared for a new entry once the entry is effected (received or paid).</summary>
+    Public Property LIMPAR_APOS_EFETIVAR As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar_Campo(value)
+        End Set
+    End Property
+
 End Class
