@@ -61,7 +61,7 @@ Partial Public Class Tela_Rel_Funcionarios
         ' A failure in Pesquisar_Funcionarios is only written to the console, so the wait screen
         ' and the log entry below still run after it.
         S9_Funcoes.Modulo_Animacoes.Exibir_Tela(Tela_Espera, Tela_Raiz, Tela_Em_Si, False, 300, 0, True, _
-                                           AddressOf ShowWaitScreenAsync, Nothing, True, Nothing)
+                                           AddressOf ScheduleReportOpen, Nothing, True, Nothing)
 
         Dim Acao As String = "Imprimiu relatório"
         S9_Classe_Dados.Util.Log.Log.Escrever(S9_Classe_Dados.Util.Log.Enum.Modulo.Relatorio, S9_Classe_Dados.Util.Log.Enum.Telas.Relatório_Cadastro_de_Funcionários, _
@@ -76,8 +76,8 @@ Partial Public Class Tela_Rel_Funcionarios
                                                             S9_Classe_Dados.Funcionarios, Classe_Funcionarios, Tela_Funcionarios)("Funcionários  - Busca",
                                                         {"Busca_Simples_Funcionarios", _
                                                          "Busca_Media_Funcionarios", _
-                                                         "Busca_Completa_Funcionarios"}, Filtros_Da_Busca:=New Tela_Funcionarios_Busca_Filtro(),
-                                                         Entidade_Fixa:=New Classe_Funcionarios(False, False))
+                                                         "Busca_Completa_Funcionarios"}, UserControl_Filtro:=New Tela_Funcionarios_Busca_Filtro(),
+                                                         Controlador:=New Classe_Funcionarios(False, False))
 
         AddHandler _Pesquisa_Funcionarios.Alterou_Template, AddressOf ApplyTemplatePhotoFlag
 

@@ -3,8 +3,9 @@ Imports S9_Classe_Dados
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' Report of the employees: all of them, or the one chosen in Detalhe_Funcionario, in name order,
-''' for the branch chosen in Detalhe_Filial (printed in the header).
+''' Report of the employees: all of them, or the one chosen in Detalhe_Funcionario, the sellers,
+''' technicians and active ones as the screen's boxes ask, by name, code or nickname, for the branch
+''' chosen in Detalhe_Filial (printed in the header).
 ''' </summary>
 Public Class Classe_Funcionarios_Relatorio
     Inherits S9Classe_Dados(Of Funcionarios)
@@ -16,11 +17,29 @@ Public Class Classe_Funcionarios_Relatorio
     Public ReadOnly Property Detalhe_Funcionario As New Detalhes_Sub_Tabela(Of Funcionarios)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Apelido", "Ordem")
     Public ReadOnly Property Detalhe_Filial As New Detalhes_Sub_Tabela(Of Filiais)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
 
+    ''' <summary>The screen's boxes of sellers, technicians and active ones: 0 all, 1 only those that are, 2 only those that are not.</summary>
+    Public Property Vendedores As Integer
+    Public Property Tecnicos As Integer
+    Public Property Ativos As Integer
+    ''' <summary>0: by name; 1: by code; 2: by nickname.</summary>
+    Public Property Ordem As Integer
+
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
-        Dim Ordem_Funcionario = CInt(If(Detalhe_Funcionario.Valor_Salvar, 0))
-        Return Contexto_Pesquisa.Set(Of Funcionarios)().
-            Where(Function(F) Ordem_Funcionario = 0 OrElse F.Ordem = Ordem_Funcionario).
-            OrderBy(Function(F) F.Nome)
+        Return Escolher(Contexto_Pesquisa.Set(Of Funcionarios)(), CInt(If(Detalhe_Funcionario.Valor_Salvar, 0)), Vendedores, Tecnicos, Ativos, Ordem)
+    End Function
+
+    ''' <summary>The employees of the filters (Ordem_Funcionario 0: all), in the order chosen.</summary>
+    Public Shared Function Escolher(Linhas As IQueryable(Of Funcionarios), Ordem_Funcionario As Integer, Vendedor As Integer, Tecnico As Integer, Ativo As Integer, Ordem As Integer) As IQueryable(Of Funcionarios)
+        Dim Consulta = Linhas.
+            Where(Function(F) (Ordem_Funcionario = 0 OrElse F.Ordem = Ordem_Funcionario) AndAlso
+                              (Vendedor = 0 OrElse F.Vendedor = (Vendedor = 1)) AndAlso
+                              (Tecnico = 0 OrElse F.Tecnico = (Tecnico = 1)) AndAlso
+                              (Ativo = 0 OrElse F.Inativo = (Ativo = 2)))
+        Select Case Ordem
+            Case 1 : Return Consulta.OrderBy(Function(F) F.Codigo)
+            Case 2 : Return Consulta.OrderBy(Function(F) F.Apelido)
+            Case Else : Return Consulta.OrderBy(Function(F) F.Nome)
+        End Select
     End Function
 
     ''' <summary>Reads the employees of the filters (Lista).</summary>
