@@ -377,4 +377,14 @@ Partial Public Class Tela_ProdServ
 
     End Function
 
+    Private _Aguarda As S9_Funcoes.Aguarda_Processo
+
+    ''' <summary>Runs a long job of the register (e.g. a copy to every product) behind a wait overlay over the screen.</summary>
+    Public ReadOnly Property Aguarda As S9_Funcoes.Aguarda_Processo
+        Get
+            If _Aguarda Is Nothing Then _Aguarda = New S9_Funcoes.Aguarda_Processo(Tela_Raiz, Tela_Em_Si)
+            Return _Aguarda
+        End Get
+    End Property
+
 End Class

@@ -132,6 +132,8 @@ Partial Public Class ProdServAuditScreen
 
             If Entidade_Selecionada Is Nothing Then Exit Sub
 
+            _Ordem_Copiar_De = Entidade_Selecionada.Ordem
+
             Dim _Dialogo As New Dialogo(Tela_Pai.Tela_Raiz,
                                         Tela_Pai.Tela_Em_Si,
                                         "Atenção",
@@ -153,6 +155,29 @@ Partial Public Class ProdServAuditScreen
             _buscaProdServ.Controlador.Pesquisar_Fotos = True
             _buscaProdServ.Buscar_Clicou_Lupa()
         End If
+    End Sub
+
+    ''' <summary>The product whose cost the search chose to copy into this one.</summary>
+    Private _Ordem_Copiar_De As Integer
+
+    ''' <summary>On Sim, the cost of the product chosen in the search is copied into this one and recalculated.</summary>
+    Private Sub AoConfirmarDialogoCopia(Dialogo As Dialogo, e As Dialogo_Concluido_EventArgs)
+        If e.Botao_Clicado <> "Sim" Then Exit Sub
+        If Not Tela_Pai.Controlador_Produtos.Controlador_Custo.Copiar_Custo_De(_Ordem_Copiar_De) Then
+            S9_Funcoes.Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Atenção", "O produto selecionado não tem custo calculado.", Retorno_Foco:=Perc_Lucro)
+            Exit Sub
+        End If
+        Tela_Pai.B_Gravar.IsEnabled = True
+        FocarPercLucro()
+    End Sub
+
+    ''' <summary>On Sim, this product's cost is written into every product the filter found, behind the register's wait overlay.</summary>
+    Private Sub AoConcluirDialogoQuantidade(Dialogo As Dialogo, e As Dialogo_Concluido_EventArgs)
+        If e.Botao_Clicado <> "Sim" Then Exit Sub
+        Dim Qtde As Integer = 0
+        Tela_Pai.Aguarda.InvokeAsync(Sub() Qtde = Tela_Pai.Controlador_Produtos.Controlador_Custo.Copiar_Custo_Para_Filtrados(),
+                                     Sub() S9_Funcoes.Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Atenção", "Custo copiado para " & Qtde & " produto(s).", Retorno_Foco:=Perc_Lucro),
+                                     Nothing, "Copiando o custo...")
     End Sub
 
     Private Sub FocarPercLucro()

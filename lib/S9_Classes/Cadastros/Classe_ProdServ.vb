@@ -584,7 +584,7 @@ Public Class Classe_ProdServ
 
     ''' <summary>
     ''' Reads again the content of a tab of the register (named after its panel: photos, promotions, fractioning, similar
-    ''' products, minimum and ideal stock; any other tab: the item's code fields) for the current item; False when there is no stored item.
+    ''' products, minimum and ideal stock, price calculation, fiscal data; any other tab: the item's code fields) for the current item; False when there is no stored item.
     ''' </summary>
     Public Function Carregar_Conteudo_Abas(Nome_Aba As String) As Boolean
         If Linha Is Nothing OrElse Linha.Ordem = 0 Then Return False
@@ -599,6 +599,10 @@ Public Class Classe_ProdServ
             Controlador_Similares.Pesquisar()
         ElseIf Nome.Contains("Estoque_Min") Then
             Controlador_Estoque.Pesquisar()
+        ElseIf Nome.Contains("Calculo_Preco") Then
+            Controlador_Custo.Carregar()
+        ElseIf Nome.Contains("Fiscais") Then
+            Controlador_Nat_Rec.Pesquisar()
         Else
             Envia_Propriedade_Detalhes(True)
         End If
@@ -628,6 +632,12 @@ Public Class Classe_ProdServ
         End If
         If _Controlador_Fornecedor IsNot Nothing AndAlso (_Controlador_Fornecedor.Ordem_Prod_Serv = 0 OrElse _Controlador_Fornecedor.Ordem_Prod_Serv = Linha.Ordem) Then
             _Controlador_Fornecedor.Gravar(Linha.Ordem)
+        End If
+        If _Controlador_Custo IsNot Nothing AndAlso (_Controlador_Custo.Ordem_Prod_Serv = 0 OrElse _Controlador_Custo.Ordem_Prod_Serv = Linha.Ordem) Then
+            _Controlador_Custo.Gravar(Linha.Ordem)
+        End If
+        If _Controlador_Nat_Rec IsNot Nothing AndAlso (_Controlador_Nat_Rec.Ordem_Prod_Serv = 0 OrElse _Controlador_Nat_Rec.Ordem_Prod_Serv = Linha.Ordem) Then
+            _Controlador_Nat_Rec.Gravar(Linha.Ordem)
         End If
     End Sub
 #End Region
@@ -745,6 +755,47 @@ Public Class Classe_ProdServ
             Return Ambiente.Seguranca.Habilita_Corporate AndAlso Controlador_Permissoes.ABA_INDUSTRIA
         End Get
     End Property
+#End Region
+
+#Region "Custo e natureza da receita"
+    Private _Controlador_Custo As Classe_Prod_Serv_Assistente_Custo
+
+    ''' <summary>The cost assistant of the current product (price calculation tab), read when first asked for it and written with it.</summary>
+    Public ReadOnly Property Controlador_Custo As Classe_Prod_Serv_Assistente_Custo
+        Get
+            Dim Ordem = If(Linha Is Nothing, 0, Linha.Ordem)
+            If _Controlador_Custo Is Nothing OrElse _Controlador_Custo.Ordem_Prod_Serv <> Ordem Then _Controlador_Custo = New Classe_Prod_Serv_Assistente_Custo(Ordem)
+            Return _Controlador_Custo
+        End Get
+    End Property
+
+    Private _Controlador_Nat_Rec As Classe_ProdServ_Nat_Rec
+
+    ''' <summary>The codes of the nature of revenue of the current product (fiscal data tab), listed when its tab opens and written with it.</summary>
+    Public ReadOnly Property Controlador_Nat_Rec As Classe_ProdServ_Nat_Rec
+        Get
+            Dim Ordem = If(Linha Is Nothing, 0, Linha.Ordem)
+            If _Controlador_Nat_Rec Is Nothing OrElse _Controlador_Nat_Rec.Ordem_Prod_Serv <> Ordem Then _Controlador_Nat_Rec = New Classe_ProdServ_Nat_Rec(Ordem)
+            Return _Controlador_Nat_Rec
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Copies the current product's codes of the nature of revenue to every other product (run by the screen's Aguarda
+    ''' on another thread, which shows the progress; Espera: a wait overlay of the caller that shows it too).
+    ''' </summary>
+    Public Sub Copiar_Todos_Codigo_Natureza_Receita(Aguarda As S9_Funcoes.Aguarda_Processo, Espera As S9_Funcoes.Espera_Circular)
+        Dim Ordem = If(Linha Is Nothing, 0, Linha.Ordem)
+        Dim Destinos As List(Of Integer)
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Destinos = Contexto.Set(Of Prod_Serv)().Where(Function(P) P.Ordem <> Ordem).Select(Function(P) P.Ordem).ToList()
+        End Using
+        Controlador_Nat_Rec.Copiar_Para(Destinos, Sub(Feitos, Total)
+                                                      Dim Texto = "Copiando códigos de natureza da receita: " & Feitos & " de " & Total
+                                                      If Aguarda IsNot Nothing Then Aguarda.Informar(Texto)
+                                                      If Espera IsNot Nothing Then Espera.Dispatcher.BeginInvoke(Sub() Espera.Mensagem.Text = Texto)
+                                                  End Sub)
+    End Sub
 #End Region
 
 #Region "Faixas de quantidade"

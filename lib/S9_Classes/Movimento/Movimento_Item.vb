@@ -35,7 +35,7 @@ Public Class Movimento_Item
         Me.New(New View_Movimento_Prod_Serv)
     End Sub
 
-    Public Sub New(Linha As View_Movimento_Prod_Serv)
+    Protected Sub New(Linha As View_Movimento_Prod_Serv)
         _Linha_Banco_Dados = Linha
     End Sub
 
