@@ -21,7 +21,11 @@ Public Class Classe_Cli_For
     ''' StartandoAutomatico: the search filters of Nome_Tela (default "Busca_Cli_For") are read at
     ''' once; otherwise on first use.
     ''' </summary>
-    Public Sub New(Optional FoiCriadoPelaClasseBase As Boolean = False, Optional StartandoAutomatico As Boolean = False, Optional Nome_Tela As String = "")
+    Public Sub New()
+        Me.New(False)
+    End Sub
+
+    Public Sub New(FoiCriadoPelaClasseBase As Boolean, Optional StartandoAutomatico As Boolean = False, Optional Nome_Tela As String = "")
         MyBase.New(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
         Me.FoiCriadoPelaClasseBase = FoiCriadoPelaClasseBase
         _Nome_Tela = If(String.IsNullOrEmpty(Nome_Tela), "Busca_Cli_For", Nome_Tela)
@@ -472,15 +476,33 @@ Public Class Classe_Cli_For
         Mensagem_Erro_Busca = ""
         Dim Achou As Boolean
         If Usar_Ordem Then
-            Achou = Acha1(Function(C) C.Ordem = Ordem AndAlso (Not Somente_Ativos OrElse C.Status <> 0), Nothing, True)
+            Achou = Acha1(Function(C) C.Ordem = Ordem AndAlso (Not Somente_Ativos OrElse Nao_Validar_Permissoes OrElse C.Status <> 0), Nothing, True)
         Else
-            Achou = Acha1(Function(C) C.Codigo = Texto_Codigo AndAlso (Not Somente_Ativos OrElse C.Status <> 0), Nothing, True)
+            Achou = Acha1(Function(C) C.Codigo = Texto_Codigo AndAlso (Not Somente_Ativos OrElse Nao_Validar_Permissoes OrElse C.Status <> 0), Nothing, True)
         End If
+        If Achou Then Carregar_Controladores_Utilizados()
         If Not Achou AndAlso Valor <> 0 Then
             Mensagem_Erro_Busca = If(Somente_Ativos, "Nenhum cadastro ativo encontrado com o código " & Texto_Codigo & ".", "Nenhum cadastro encontrado com o código " & Texto_Codigo & ".")
         End If
         Return Achou
     End Function
+
+    ''' <summary>Find any row, an inactive one too (the register's rules are not checked on finding it).</summary>
+    Public Property Nao_Validar_Permissoes As Boolean
+
+    ''' <summary>The lists of the row that Acha1 reads with it (a screen turns on those it shows).</summary>
+    Public Property Utiliza_Controlador_Contatos As Boolean
+    Public Property Utiliza_Controlador_Credito As Boolean
+    Public Property Utiliza_Controlador_Efetuados As Boolean
+    Public Property Utiliza_Controlador_Mala As Boolean
+    Public Property Utiliza_Controlador_Documentos_Autorizados As Boolean
+
+    Private Sub Carregar_Controladores_Utilizados()
+        If Utiliza_Controlador_Contatos Then Acha_Contatos(True)
+        If Utiliza_Controlador_Efetuados Then Controlador_Efetuados.Pesquisar(Linha.Ordem, True)
+        If Utiliza_Controlador_Mala Then Controlador_Mala.Pesquisar(Linha.Ordem, True)
+        If Utiliza_Controlador_Documentos_Autorizados Then Controlador_Documentos_Autorizados_XML.Pesquisar(Linha.Ordem, True)
+    End Sub
 
     ''' <summary>
     ''' The code and name of another row that already uses Codigo ("" when none does).
@@ -598,12 +620,12 @@ Public Class Classe_Cli_For
         End Get
     End Property
 
-    Private _Detalhe_Paises As Detalhes_Sub_Tabela(Of Paises)
+    Private _Detalhe_Paises As Detalhes_Sub_Tabela(Of Paises, Cli_For)
 
     ''' <summary>The country of the row.</summary>
-    Public ReadOnly Property Detalhe_Paises As Detalhes_Sub_Tabela(Of Paises)
+    Public ReadOnly Property Detalhe_Paises As Detalhes_Sub_Tabela(Of Paises, Cli_For)
         Get
-            If _Detalhe_Paises Is Nothing Then _Detalhe_Paises = New Detalhes_Sub_Tabela(Of Paises)(Conexao, "Codigo", "Nome", "Ordem")
+            If _Detalhe_Paises Is Nothing Then _Detalhe_Paises = New Detalhes_Sub_Tabela(Of Paises, Cli_For)(Conexao, "Codigo", "Nome", "Ordem")
             Return _Detalhe_Paises
         End Get
     End Property

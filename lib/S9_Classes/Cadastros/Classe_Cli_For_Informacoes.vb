@@ -21,9 +21,6 @@ Public Class Classe_Cli_For_Informacoes
         AddHandler Detalhe_Filial_Receber.Valor_SalvarChanged, Sub() Zerar_Valores_Quadros_Receber()
     End Sub
 
-    ''' <summary>The screen shows any row, an inactive one too (no check of the register's rules on finding it).</summary>
-    Public Property Nao_Validar_Permissoes As Boolean
-
     ''' <summary>
     ''' Finds the row the screen was opened for: Valor is its key (Ordem), as the register that opens the screen holds
     ''' it. Only an active row with Somente_Ativos, unless Nao_Validar_Permissoes.

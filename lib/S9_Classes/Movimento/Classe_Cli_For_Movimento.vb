@@ -74,6 +74,14 @@ Public Class Classe_Cli_For_Movimento
         Detalhe_Op_Entrada.Valor_Salvar = Chave(Linha.Ordem_Operacao_Padrao_Entrada)
     End Sub
 
+    ''' <summary>The country of the customer as the movement's quick edit picks it (Carrega_Detalhe_Paises makes it).</summary>
+    Public Shadows ReadOnly Property Detalhe_Paises As S9_Utilitarios_Dados.Detalhes_Sub_Tabela(Of Paises, View_Cli_For_Movimento)
+
+    ''' <summary>Makes the country sub-table the movement's quick edit opens.</summary>
+    Public Sub Carrega_Detalhe_Paises()
+        If _Detalhe_Paises Is Nothing Then _Detalhe_Paises = New S9_Utilitarios_Dados.Detalhes_Sub_Tabela(Of Paises, View_Cli_For_Movimento)(Conexao, "Codigo", "Nome", "Ordem")
+    End Sub
+
     Private Shared Function Chave(Ordem As Integer) As Object
         Return If(Ordem = 0, Nothing, CObj(Ordem))
     End Function
