@@ -16,6 +16,18 @@ Public Class Tela_Busca_Movimento_Saida
     Public WithEvents DataGrid_Busca As JaltaRioDataGrid
 #End Region
 
+    ''' <summary>
+    ''' The search of the sale movements: the filter panel given, the header filters of the sale and,
+    ''' with Exibir_Grade_Prod_Serv, the products of the movement found beside the result.
+    ''' </summary>
+    Public Sub New(Titulo As String, UserControl_Filtro As UserControl, Exibir_Grade_Prod_Serv As Boolean, Controlador As Classe_Movimento_Saida_Tela_Saida, Nome_Tela As String)
+        MyBase.New(Titulo, {"Busca_Simples_Movimento", "Busca_Completa_Movimento", "Busca_Completa_Movimento_Datagrid"}, "Estilo_Expander_Busca_Movimento", "Estilo_Borda_Externa_Movimento", "Nome", UserControl_Filtro,
+                   Ultimos_Acessados_Titulo:="Últimos Acessados", Recentes_Salva_Busca:=True, Controlador:=Controlador,
+                   UserControl_Expander_Cabecalho:=New UC_Movimento_Busca_Filtro_Cabecalho_Saida,
+                   UserControl_Conteudo_Adicional:=If(Exibir_Grade_Prod_Serv, New UC_Movimento_Busca_Conteudo_Adicional(Of Classe_Movimento_Saida_Tela_Saida, Tela_Movimento_Saida), Nothing),
+                   Nome_Tela:=Nome_Tela)
+    End Sub
+
 #Region "Alterar Template"
     Private Sub Tela_Busca_Movimento_Saida_Alterou_Template(Sender As Object, Nome_Template As String) Handles MyBase.Alterou_Template
         If Nome_Template = "Busca_Completa_Movimento" Then

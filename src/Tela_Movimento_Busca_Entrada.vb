@@ -31,7 +31,7 @@ Public Class Tela_Movimento_Busca_Entrada
         MyBase.Prepara_Filtros_Operacao()
         ' Operation search is limited to entry operations; throws if the controller is not
         ' Classe_Operacoes.
-        DirectCast(_Tela_Busca_Operacao.Controlador, Classe_Operacoes).Operacao = Enumerador.Tipos_Operacao.Entrada
+        DirectCast(_Tela_Busca_Operacao.Controlador, Classe_Operacoes_Movimento).Operacao = Enumerador.Tipos_Operacao.Entrada
     End Sub
 
     Protected Overrides Sub Prepara_Filtros_Vendedor()

@@ -117,8 +117,9 @@ Partial Public Class Tela_Movimento_Saida
 
         ' Template changes reapply the panel layout, and the end of the search hands the
         ' chosen entry to ImportSelectedMovement.
-        AddHandler Tela_Busca_Entrada.Alterou_Template, AddressOf ApplySearchPanel
-        AddHandler Tela_Busca_Entrada.Terminou_Pesquisa, AddressOf ImportSelectedMovement
+        Dim Contexto_Busca As New EntradaBuscaContext With {.SearchBox = Tela_Busca_Entrada, .OutputScreen = Me}
+        AddHandler Tela_Busca_Entrada.Alterou_Template, AddressOf Contexto_Busca.ApplySearchPanel
+        AddHandler Tela_Busca_Entrada.Terminou_Pesquisa, AddressOf Contexto_Busca.ImportSelectedMovement
 
         ' Focus returns to the product/service search field when the selection closes.
         Tela_Busca_Entrada.Abrir_Selecao(Me.Tela_Raiz, Me.Tela_Em_Si, Retorna_Objeto_Foco_Aba_Atual(), "", New Thickness(Left:=45, Top:=40, Right:=45, Bottom:=40), Me.UC_Movimento_Prod_Serv.UC_Movimento_Prod_Serv_Cabecalho.Busca_ProdServ, Falso, Verdadeiro, Falso, Falso, Falso)
@@ -271,10 +272,8 @@ Partial Public Class Tela_Movimento_Saida
                     Exibir_Dialogo("Atenção",
                                    "Existem itens com CFOP controlado e não é possível importar sem saber qual é o cliente/empresa para a saída." & vbTab &
                                    "Favor primeiro definir um cliente/empresa para esta saída e depois sim, importar os itens.",
-                                   Importar_Itens_Sem_Cli_For,
-                                   Falso,
-                                   S9_Funcoes.Tamanhos_Dialogo_Modal.Medio,
-                                   Icone:=Dialogo.Icones.Informacao)
+                                   Retorna_Objeto_Foco_Aba_Atual(),
+                                   Falso)
                     Exit Sub
                 End If
             End If
@@ -285,6 +284,29 @@ Partial Public Class Tela_Movimento_Saida
         Importar_Itens_MenuOpcao(Lista_Itens:=Lista_Itens,
                                  Cli_For:=Cli_For,
                                  Exceprions_Message:=Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' Imports the items into the sale (it takes the customer given when it has none) and works out
+    ''' the items' commissions again; the items refused are listed with why, an error stops it
+    ''' (shown after Exceprions_Message, when given).
+    ''' </summary>
+    Private Sub Importar_Itens_MenuOpcao(ByVal Lista_Itens As IEnumerable(Of Movimento_Item),
+                                         ByVal Cli_For As View_Cli_For_Movimento,
+                                         ByVal Exceprions_Message As String)
+        If Lista_Itens Is Nothing Then Exit Sub
+        Dim Itens_Nao_Importados As Dictionary(Of Movimento_Item, Exception)
+        Try
+            Itens_Nao_Importados = Controlador_Movimento.Importar_Itens(Lista_Itens, Cli_For)
+            Controlador_Movimento.Controlador_Itens.Recalcular_Comissao_Itens()
+            Grava_Log_V2(S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Outros, "Importou Itens.")
+        Catch ex As Exception
+            Exibir_Dialogo("Atenção", If(String.IsNullOrEmpty(Exceprions_Message), "", Exceprions_Message & vbCrLf) & ex.Message, Retorna_Objeto_Foco_Aba_Atual(), Verdadeiro)
+            Exit Sub
+        End Try
+        If Itens_Nao_Importados.Count > 0 Then
+            UC_Movimento_Erro_Item_Nao_Importado.Exibir(Itens_Nao_Importados, Tela_Raiz, Tela_Em_Si, "Itens não importados", Retorna_Objeto_Foco_Aba_Atual())
+        End If
     End Sub
 
     ''' <summary>
@@ -358,7 +380,8 @@ Partial Public Class Tela_Movimento_Saida
                                               True,
                                               False)
 
-        AddHandler Dialogo_Mensagem.Dialogo_Concluido, AddressOf OpenTransferSearch
+        Dim Importacao As New ImportaOrdensHolder With {.Screen = Me}
+        AddHandler Dialogo_Mensagem.Dialogo_Concluido, AddressOf Importacao.OpenTransferSearch
     End Sub
 
     ''' <summary>
@@ -407,11 +430,12 @@ Partial Public Class Tela_Movimento_Saida
         ' The copied order details arrive through OnOrdemServicoCopied.
         Dim Tela_OS = New ServiceOrderImportScreen(ServiceOrderImportScreen.Aberta_Por.Tela_Saida, Me.Tela_Raiz, Me.Tela_Em_Si, _UC_Movimento_Prod_Serv.UC_Movimento_Prod_Serv_Cabecalho.Busca_ProdServ)
         Tela_OS.Controlador_OS.Controlador_Filtro.Detalhe_Cli_For.Valor_Salvar = Controlador_Movimento.Controlador_Cli_For.Linha.Ordem
-        AddHandler Tela_OS.Copiar_Detalhes_OS, AddressOf OnOrdemServicoCopied
+        Dim Importacao As New ImportarOrdemServicoContext With {.OrdemServico = Tela_OS, .Screen = Me}
+        AddHandler Tela_OS.Copiar_Detalhes_OS, AddressOf Importacao.OnOrdemServicoCopied
     End Sub
 
     Private Sub Mostrar_OS_Importada_MouseUp(sender As Object, e As RoutedEventArgs) Handles Mostrar_OS_Importada.MouseUp
-        Mostrar_Numero_OS_Importada()
+        Mostra_Ordens_Importadas()
     End Sub
 
 #End Region

@@ -891,4 +891,15 @@ Public Class View_Movimento_Prod_Serv
         End Set
     End Property
 
+    ''' <summary>Whether the item's product has a CFOP of its own (it cannot go into a movement whose customer is unknown).</summary>
+    Private _Prod_Serv_Possui_CFOP_Controlado As Boolean
+    Public Property Prod_Serv_Possui_CFOP_Controlado As Boolean
+        Get
+            Return _Prod_Serv_Possui_CFOP_Controlado
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Prod_Serv_Possui_CFOP_Controlado, value)
+        End Set
+    End Property
+
 End Class
