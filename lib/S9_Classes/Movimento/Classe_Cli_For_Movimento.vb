@@ -121,5 +121,13 @@ Public Class Classe_Cli_For_Movimento
         End Using
     End Function
 
+    ''' <summary>An e-mail of the person (Linha): the first of its contacts that has one ("" when none).</summary>
+    Public Function Retorna_Um_Email() As String
+        If Linha Is Nothing Then Return ""
+        Dim Ordem_Cli_For = Linha.Ordem
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Return If(Contexto.Set(Of Cli_For_Contatos)().Where(Function(C) C.Ordem_Cli_For = Ordem_Cli_For AndAlso C.Email <> "").OrderBy(Function(C) C.Ordem).Select(Function(C) C.Email).FirstOrDefault(), "")
+        End Using
+    End Function
 
 End Class
