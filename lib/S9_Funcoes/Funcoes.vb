@@ -9,7 +9,8 @@ Imports System.Windows.Threading
 ''' <summary>Small helpers of the screens: key filters, clicks on lists and grids, error marks, text and number helpers.</summary>
 Public Module Funcoes
 
-    Private _Dialogo_Linear As Window
+    ' The small window of Carrega_Dialogo_Linear (kept as Object so that the text and number helpers of this module load without WPF).
+    Private _Dialogo_Linear As Object
 
 #Region "Teclas"
 
@@ -95,27 +96,65 @@ Public Module Funcoes
         Elemento.Dispatcher.BeginInvoke(DispatcherPriority.Input, New Action(Sub() Elemento.Focus()))
     End Sub
 
+    ''' <summary>
+    ''' After a search: the rows found go into the grid that asked for it (Sender), the first one chosen, and the grid
+    ''' takes the focus, as a key down would go on in it; then Nome_do_Metodo, when given, is called on Sender with
+    ''' its arguments.
+    ''' </summary>
+    Public Sub Focus_ItemSource_DataGrid_KeyDown(Itemsource As IEnumerable, Sender As Object, Nome_do_Metodo As String, Argumentos_do_Metodo As Object())
+        Dim Grade = TryCast(Sender, Selector)
+        If Grade IsNot Nothing Then
+            If Itemsource IsNot Nothing AndAlso Grade.ItemsSource IsNot Itemsource Then Grade.ItemsSource = Itemsource
+            If Grade.Items.Count > 0 AndAlso Grade.SelectedIndex < 0 Then Grade.SelectedIndex = 0
+            Focar_Elemento(Grade)
+        End If
+        If Sender IsNot Nothing AndAlso Not String.IsNullOrEmpty(Nome_do_Metodo) Then
+            CallByName(Sender, Nome_do_Metodo, CallType.Method, If(Argumentos_do_Metodo, New Object() {}))
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Whether the text is a valid CPF (11 digits) or CNPJ (14 digits): its punctuation aside, the two check digits
+    ''' agree with the others (modulo 11) and the digits are not all the same. Anything else is not valid.
+    ''' </summary>
+    Public Function Verifica_CNPJ_CPF(Documento As String) As Boolean
+        Dim Digitos = Manuseio_Strings.Limpa_CPF_CNPJ(Documento)
+        If (Digitos.Length <> 11 AndAlso Digitos.Length <> 14) OrElse Digitos.Distinct().Count() = 1 Then Return False
+        For Posicao As Integer = Digitos.Length - 2 To Digitos.Length - 1
+            Dim Soma As Integer = 0
+            For I As Integer = 0 To Posicao - 1
+                ' CPF weights run down from Posicao + 1 to 2; CNPJ weights run down to 2 and start again at 9.
+                Dim Peso As Integer = If(Digitos.Length = 11, Posicao + 1 - I, (Posicao - 1 - I) Mod 8 + 2)
+                Soma += (AscW(Digitos(I)) - 48) * Peso
+            Next
+            Dim Resto As Integer = Soma Mod 11
+            If AscW(Digitos(Posicao)) - 48 <> If(Resto < 2, 0, 11 - Resto) Then Return False
+        Next
+        Return True
+    End Function
+
     ''' <summary>Shows a small window with a text and a running bar until Fecha_Dialogo_Linear.</summary>
     Public Sub Carrega_Dialogo_Linear(Texto As String)
         Fecha_Dialogo_Linear()
         Dim Painel As New StackPanel With {.Margin = New Thickness(20)}
         Painel.Children.Add(New TextBlock With {.Text = Texto, .TextWrapping = TextWrapping.Wrap, .Margin = New Thickness(0, 0, 0, 10)})
         Painel.Children.Add(New ProgressBar With {.IsIndeterminate = True, .Height = 12})
-        _Dialogo_Linear = New Window With {.Content = Painel, .Width = 360, .SizeToContent = SizeToContent.Height,
+        Dim Janela As New Window With {.Content = Painel, .Width = 360, .SizeToContent = SizeToContent.Height,
                                            .WindowStyle = WindowStyle.ToolWindow, .ResizeMode = ResizeMode.NoResize,
                                            .ShowInTaskbar = False, .Topmost = True,
                                            .WindowStartupLocation = WindowStartupLocation.CenterScreen}
         If Application.Current IsNot Nothing AndAlso Application.Current.MainWindow IsNot Nothing AndAlso
            Application.Current.MainWindow.IsVisible Then
-            _Dialogo_Linear.Owner = Application.Current.MainWindow
-            _Dialogo_Linear.WindowStartupLocation = WindowStartupLocation.CenterOwner
+            Janela.Owner = Application.Current.MainWindow
+            Janela.WindowStartupLocation = WindowStartupLocation.CenterOwner
         End If
-        _Dialogo_Linear.Show()
+        _Dialogo_Linear = Janela
+        Janela.Show()
     End Sub
 
     Public Sub Fecha_Dialogo_Linear()
         If _Dialogo_Linear Is Nothing Then Exit Sub
-        _Dialogo_Linear.Close()
+        DirectCast(_Dialogo_Linear, Window).Close()
         _Dialogo_Linear = Nothing
     End Sub
 

@@ -91,4 +91,5 @@ Public Enum Tamanhos_Dialogo_Modal
     Tamanho_Normal
     Tamano_Pequeno
     Um_Quarto
+    Modal_Ajuste_Altura_Conteudo
 End Enum
