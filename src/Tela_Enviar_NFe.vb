@@ -77,6 +77,59 @@ Public Partial Class Tela_Enviar_NFe
 
 #End Region
 
+#Region "Envio"
+    ''' <summary>The result of the sending on this screen: 0 not sent yet, 1 authorised, 2 refused or failed.</summary>
+    Public Property Situacao As Integer
+
+    Public ReadOnly Property Nota_Autorizada As Boolean
+        Get
+            Return Situacao = 1
+        End Get
+    End Property
+
+    ''' <summary>Set once the user works the screen himself (DANFE, e-mail): the movement screen then leaves the steps after the authorisation to him.</summary>
+    Public Property Mudanca_Tela_Interativo As Boolean
+
+    Private Sub Usuario_Interagiu() Handles B_Danfe.Click, B_Email.Click, B_Email_Erro.Click
+        Mudanca_Tela_Interativo = True
+    End Sub
+
+    ''' <summary>
+    ''' Checks that the note can be sent (the employee may issue notes, the movement is written, its note is not yet
+    ''' authorised); the problems are listed and the send button is enabled only when there are none.
+    ''' </summary>
+    Public Sub Verificar()
+        Controlador.Lista_Erros.Clear()
+        If Not Controlador.Controlador_Permissoes.NFE_PODE_EMITIR Then
+            Controlador.Lista_Erros.Add("O funcionário '" & Ambiente.Usuario_Atual.Instancia.Apelido & "' não tem permissão para emitir notas.")
+        End If
+        Dim Movimento As Classe_Movimento = Controlador.Controlador_Movimento
+        If Movimento Is Nothing OrElse Movimento.Linha Is Nothing OrElse Movimento.Linha_Nova Then
+            Controlador.Lista_Erros.Add("Grave a movimentação antes de enviar a nota.")
+        ElseIf Controlador.Acha1(Movimento.Linha.Ordem, Identificacao_Envio) AndAlso Not String.IsNullOrEmpty(Controlador.Linha.Protocolo_Autorizacao) Then
+            Situacao = 1
+            Controlador.Lista_Erros.Add("A nota já foi autorizada.")
+        End If
+        B_Enviar_Nota.IsEnabled = Controlador.Lista_Erros.Count = 0
+    End Sub
+
+    Private ReadOnly Property Identificacao_Envio As Enumerador.Movimento.Identificacao_Documento
+        Get
+            Return If(NFCe, Enumerador.Movimento.Identificacao_Documento.NFCe, Enumerador.Movimento.Identificacao_Documento.NFe)
+        End Get
+    End Property
+
+    ''' <summary>Generates the note of the movement and sends it; the answer (or the error) is shown on the screen.</summary>
+    Private Async Sub B_Enviar_Nota_Click() Handles B_Enviar_Nota.Click
+        Verificar()
+        If Not B_Enviar_Nota.IsEnabled Then Exit Sub
+        B_Enviar_Nota.IsEnabled = False
+        Dim Autorizada As Boolean = Await Controlador.Enviar_NFe_Movimento(Identificacao_Envio)
+        Situacao = If(Autorizada, 1, 2)
+        B_Enviar_Nota.IsEnabled = Not Autorizada
+    End Sub
+#End Region
+
 #Region "Metodos"
     Public Sub New(Container_Raiz As Grid, Container_Desabilitar As Grid, Identificacao_Documento As Enumerador.Movimento.Identificacao_Documento)
         InitializeComponent()

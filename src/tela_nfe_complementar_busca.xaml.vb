@@ -1,4 +1,4 @@
-Imports System.Windows
+﻿Imports System.Windows
 Imports System.Windows.Input
 Imports S9_Funcoes
 Imports S9_Classes
@@ -20,6 +20,7 @@ Public Class Tela_NFe_Complementar_Busca
 
     Public Async Sub Pesquisar()
 
+        Await _Tela_Pai.Controlador.Pesquisar(_Tela_Pai.Controlador_Movimento_Origem.Linha.Ordem)
 
     End Sub
 

@@ -361,6 +361,120 @@ Public Class Classe_Movimento_NFe
     End Function
 #End Region
 
+#Region "Nota do movimento"
+    ''' <summary>
+    ''' Reads the note of a movement (of the model of Identificacao; Ordem_Movimento 0: the movement of Controlador_Movimento)
+    ''' as its XML file holds it. Nothing when the movement has no note; a note whose XML was not generated throws
+    ''' Sem_XML_Para_Deserializar. A note not authorised comes with an empty protocol (protNFe.infProt Nothing).
+    ''' </summary>
+    Public Function Retorna_nfeProc(Ordem_Movimento As Integer, Identificacao As Identificacao_Documento) As nfeProc
+        If Ordem_Movimento = 0 AndAlso _Controlador_Movimento IsNot Nothing AndAlso _Controlador_Movimento.Linha IsNot Nothing Then Ordem_Movimento = _Controlador_Movimento.Linha.Ordem
+        If Not Acha1(Ordem_Movimento, Identificacao) Then Return Nothing
+        If String.IsNullOrEmpty(Linha.XML_NFe) Then Throw New S9_Excecao.Excecoes.NFe.Sem_XML_Para_Deserializar()
+        Dim Nota As nfeProc
+        Using Leitor As New StringReader(Linha.XML_NFe)
+            Nota = nfeProc.Ler(Leitor)
+        End Using
+        If Nota.protNFe Is Nothing Then Nota.protNFe = New nfeProc.TprotNFe
+        If Nota.protNFe.infProt Is Nothing AndAlso Not String.IsNullOrEmpty(Linha.Protocolo_Autorizacao) Then
+            Nota.protNFe.infProt = New nfeProc.TinfProt With {.nProt = Linha.Protocolo_Autorizacao}
+        End If
+        Return Nota
+    End Function
+
+    ''' <summary>
+    ''' Generates the note of the movement of Controlador_Movimento (model of Identificacao): the row of the note is
+    ''' created with the next number of the branch and model the first time, and its XML is built again from the
+    ''' movement, its customer and items and the branch (issuer, issuing type, environment). An authorised note is
+    ''' not generated again.
+    ''' </summary>
+    Public Sub Gerar_NFe_Movimento(Identificacao As Identificacao_Documento)
+        Dim Movimento = _Controlador_Movimento
+        If Movimento Is Nothing OrElse Movimento.Linha Is Nothing OrElse Movimento.Linha_Nova OrElse Movimento.Linha.Ordem = 0 Then
+            Throw New InvalidOperationException("Grave a movimentação antes de emitir a nota.")
+        End If
+        Dim Filial = Ambiente.Filial_Atual.Instancia
+        If Filial Is Nothing Then Throw New InvalidOperationException("A filial atual não foi definida.")
+        Dim Itens = Movimento.Controlador_Itens.Lista_Sem_Excluidos.Select(Function(I) I.Linha_Banco_Dados).ToList()
+        If Itens.Count = 0 Then Throw New InvalidOperationException("A movimentação não tem itens.")
+        Dim CFOP As String = Itens.Select(Function(I) If(String.IsNullOrEmpty(I.Codigo_CFOP_Prod_NF), I.CFOP_NF, I.Codigo_CFOP_Prod_NF)).FirstOrDefault(Function(C) Not String.IsNullOrEmpty(C))
+        If String.IsNullOrEmpty(CFOP) Then Throw New InvalidOperationException("Informe o CFOP dos itens da movimentação.")
+        Dim Natureza As String = Movimento.Linha.Natureza_Movimento
+        If String.IsNullOrEmpty(Natureza) AndAlso Movimento.Controlador_Operacoes IsNot Nothing AndAlso Movimento.Controlador_Operacoes.Linha IsNot Nothing Then Natureza = Movimento.Controlador_Operacoes.Linha.Nome
+        If String.IsNullOrEmpty(Natureza) Then Throw New InvalidOperationException("Informe a natureza da operação.")
+
+        Dim Modelo_Nota As String = If(Identificacao = Identificacao_Documento.NFCe, "65", "55")
+        Dim Ordem_Movimento As Integer = Movimento.Linha.Ordem
+        Dim Ordem_Filial As Integer = Movimento.Linha.Ordem_Filial
+        Dim Ordem_Cli_For As Integer = Movimento.Linha.Ordem_Cli_For
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Notas = Contexto.Set(Of View_Movimento_Resumo_NFe)()
+            Dim Nota = Notas.FirstOrDefault(Function(N) N.Ordem_Movimento = Ordem_Movimento AndAlso N.Modelo = Modelo_Nota)
+            If Nota IsNot Nothing AndAlso Not String.IsNullOrEmpty(Nota.Protocolo_Autorizacao) Then Throw New InvalidOperationException("A nota já foi autorizada.")
+            If Nota Is Nothing Then
+                Dim Ultimo As Integer? = Notas.Where(Function(N) N.Ordem_Filial = Ordem_Filial AndAlso N.Modelo = Modelo_Nota).Max(Function(N) CType(N.Numero, Integer?))
+                Nota = New View_Movimento_Resumo_NFe With {.Ordem_Movimento = Ordem_Movimento, .Modelo = Modelo_Nota, .Serie = "1",
+                                                           .Numero = If(Ultimo, 0) + 1, .Ordem_Filial = Ordem_Filial}
+                Notas.Add(Nota)
+            End If
+            Dim Destinatario As Cli_For = Contexto.Set(Of Cli_For)().FirstOrDefault(Function(C) C.Ordem = Ordem_Cli_For)
+            With Nota
+                .Sequencia = Movimento.Linha.Sequencia
+                .Tipo_Movimento = If(Movimento.Entrada_Saida_Enum = S9_Ambiente.Enumerador.Tipos_Operacao.Entrada, "E", "S")
+                .Data_Emissao = Date.Now
+                .Ordem_Cli_For = Ordem_Cli_For
+                .Nome_Cli_For = If(Destinatario Is Nothing, "", Destinatario.Nome)
+                .XML_NFe = Montar_XML_NFe(Nota, CStr(Filial.UF), CStr(Filial.CNPJ), CStr(Filial.Nome), CStr(Filial.IE), Destinatario, Itens, Natureza, CFOP,
+                                          CType(CInt(Filial.NFe_Tipo_Emissao), NFe_Tipo_Emissao), New Random().Next(1, 99999999), CBool(Filial.NFe_Producao)).ToString(SaveOptions.DisableFormatting)
+                .Situacao = ""
+                .Mensagem_Retorno = ""
+            End With
+            Contexto.SaveChanges()
+        End Using
+        Acha1(Ordem_Movimento, Identificacao)
+    End Sub
+
+    ''' <summary>
+    ''' Generates the note of the movement and sends it to the SEFAZ for authorisation. Authorised (cStat 100 in the
+    ''' protocol) the note keeps its protocol and Processar_Impressao_Danfe is raised; otherwise the reason is kept in
+    ''' the note and in Lista_Erros, Nota_Enviada_Com_Erro is set and Erro is raised. True
+    ''' when authorised.
+    ''' </summary>
+    Public Async Function Enviar_NFe_Movimento(Identificacao As Identificacao_Documento) As Task(Of Boolean)
+        Lista_Erros.Clear()
+        Nota_Enviada_Com_Erro = False
+        If Identificacao <> Identificacao_Documento.NFCe AndAlso Not Dados_Hora_Saida_NFe.Preenchido Then RaiseEvent Chama_Tela_Data_Saida()
+        Dim Erro As Exception = Await Task.Run(Function() As Exception
+                                                    Try
+                                                        Mensagem = "Gerando a nota"
+                                                        Gerar_NFe_Movimento(Identificacao)
+                                                        Mensagem = "Enviando a nota"
+                                                        Dim Resposta = XDocument.Parse(New Servico_NFe_SEFAZ().Autorizar(Linha.XML_NFe, UF_Filial(), CBool(Ambiente.Filial_Atual.Instancia.NFe_Producao)))
+                                                        Dim Protocolo = Resposta.Descendants(XName.Get("infProt", Namespace_NFe)).FirstOrDefault()
+                                                        Dim Valor = Function(Nome As String) If(If(Protocolo, Resposta.Root).Descendants(XName.Get(Nome, Namespace_NFe)).Select(Function(E) E.Value).FirstOrDefault(), "")
+                                                        If Valor("cStat") = "100" Then
+                                                            Linha.Protocolo_Autorizacao = Valor("nProt")
+                                                            Gravar_Situacao(Linha, "A", Valor("xMotivo"))
+                                                            Return Nothing
+                                                        End If
+                                                        Throw New InvalidOperationException(Valor("cStat") & " - " & Valor("xMotivo"))
+                                                    Catch ex As Exception
+                                                        If Linha IsNot Nothing AndAlso Linha.Ordem <> 0 Then Gravar_Situacao(Linha, "E", ex.Message)
+                                                        Return ex
+                                                    End Try
+                                                End Function)
+        Mensagem = ""
+        If Erro IsNot Nothing Then
+            Nota_Enviada_Com_Erro = True
+            Lista_Erros.Add(Erro.Message)
+            RaiseEvent Erro(Erro)
+            Return False
+        End If
+        RaiseEvent Processar_Impressao_Danfe()
+        Return True
+    End Function
+#End Region
+
 #Region "XML"
     ''' <summary>
     ''' Writes the XML of the note of the movement (Controlador_Movimento) or of the selected note into the folder of the

@@ -94,4 +94,30 @@ Public Class Classe_Movimento_SAT
         If Retorno_SAT.houveErro Then Throw New InvalidOperationException("O SAT não cancelou o CF-e: " & Resposta.Codigo & " - " & Resposta.Mensagem)
     End Sub
 
+    ''' <summary>
+    ''' Shows the extract of the sale's CF-e (issuer, number, access key, items and total, read from the XML the SAT
+    ''' authorised) in a window to print. Campo_Obrigatorio_Branco when the CF-e has no authorised XML.
+    ''' </summary>
+    Public Sub Abrir_DANFe()
+        Dim Documentos = Controlador_Movimento.Controlador_Documentos_Fiscais
+        If Not Documentos.Acha1("59", Controlador_Movimento.Linha.Ordem) OrElse String.IsNullOrEmpty(Documentos.Linha.XML_Autorizacao) Then
+            Throw New Campo_Obrigatorio_Branco("XML do CF-e")
+        End If
+        Dim XML = System.Xml.Linq.XDocument.Parse(Documentos.Linha.XML_Autorizacao)
+        Dim Valor = Function(Nome As String) If(XML.Descendants().FirstOrDefault(Function(E) E.Name.LocalName = Nome)?.Value, "")
+        Dim Texto As New Text.StringBuilder
+        Texto.AppendLine(Valor("xNome")).AppendLine("CNPJ " & Valor("CNPJ") & "   IE " & Valor("IE"))
+        Texto.AppendLine("Extrato nº " & Valor("nCFe") & " do CF-e-SAT").AppendLine("Chave: " & Documentos.Linha.Chave_Acesso).AppendLine()
+        For Each Produto In XML.Descendants().Where(Function(E) E.Name.LocalName = "prod")
+            Dim Campo = Function(Nome As String) If(Produto.Elements().FirstOrDefault(Function(E) E.Name.LocalName = Nome)?.Value, "")
+            Texto.AppendLine(Campo("cProd") & "  " & Campo("xProd") & "  " & Campo("qCom") & " x " & Campo("vUnCom") & " = " & Campo("vProd"))
+        Next
+        Texto.AppendLine().AppendLine("Total R$ " & Valor("vCFe"))
+        Dim Documento As New Windows.Documents.FlowDocument(New Windows.Documents.Paragraph(New Windows.Documents.Run(Texto.ToString()))) With {
+            .FontFamily = New Windows.Media.FontFamily("Courier New"), .FontSize = 11, .PagePadding = New Windows.Thickness(30)}
+        Dim Janela As New Windows.Window With {.Title = "Extrato do CF-e-SAT", .Width = 500, .Height = 700, .WindowStartupLocation = Windows.WindowStartupLocation.CenterScreen,
+                                               .Content = New Windows.Controls.FlowDocumentReader With {.Document = Documento}}
+        Janela.Show()
+    End Sub
+
 End Class

@@ -1393,4 +1393,16 @@ Public MustInherit Class Classe_Movimento
 
 #End Region
 
+#Region "SAT do movimento"
+    Private _Controlador_Movimento_SAT As Classe_Movimento_SAT
+
+    ''' <summary>The CF-e-SAT of the movement.</summary>
+    Public ReadOnly Property Controlador_Movimento_SAT As Classe_Movimento_SAT
+        Get
+            If _Controlador_Movimento_SAT Is Nothing Then _Controlador_Movimento_SAT = New Classe_Movimento_SAT(Me)
+            Return _Controlador_Movimento_SAT
+        End Get
+    End Property
+#End Region
+
 End Class

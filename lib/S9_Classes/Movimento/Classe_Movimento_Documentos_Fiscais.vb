@@ -73,4 +73,16 @@ Public Class Classe_Movimento_Documentos_Fiscais
         Return Lista.OfType(Of Movimento_Documentos_Fiscais)().LastOrDefault(Function(D) D.Modelo = Modelo)
     End Function
 
+#Region "Documento do modelo"
+    ''' <summary>Reads the movement's (last) document of the model into Linha; False when it has none.</summary>
+    Public Overloads Function Acha1(Modelo As String, Ordem_Movimento As Integer) As Boolean
+        Dim Ordem As Integer
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Ordem = Contexto.Set(Of Movimento_Documentos_Fiscais)().Where(Function(D) D.Ordem_Movimento = Ordem_Movimento AndAlso D.Modelo = Modelo).
+                        OrderByDescending(Function(D) D.Ordem).Select(Function(D) D.Ordem).FirstOrDefault()
+        End Using
+        Return Ordem <> 0 AndAlso Acha1(CLng(Ordem))
+    End Function
+#End Region
+
 End Class
