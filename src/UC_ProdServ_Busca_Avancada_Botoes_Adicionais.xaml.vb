@@ -206,8 +206,8 @@ Partial Public Class UC_ProdServ_Busca_Avancada_Botoes_Adicionais
                                                         End If
                                                     End Sub
 
-            AddHandler Tela_Estoque.Botoes_Controle_Tela.Antes_Fechar, Sub(Tela As JaltaRioTela_Acoplavel, Usuario_Iniciou As Boolean)
-                                                                           Usuario_Iniciou = False
+            AddHandler Tela_Estoque.Botoes_Controle_Tela.Antes_Fechar, Sub(Tela As Object, e As ControleTelaEventArgs)
+                                                                           e.Cancelar = True
 
                                                                            ' Closing is queued through Fechar_Tela at high
                                                                            ' priority rather than being done inside the

@@ -32,6 +32,13 @@ Partial Public Class ProdServDialogScreen
         Exibir_Tela(Me, Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, True, 300, 0, True, AddressOf FocusAddAndStartChecker, Nothing, True, Nothing)
     End Sub
 
+    ''' <summary>The name typed for an edition as it is kept: one plain line, without spaces around it.</summary>
+    Private ReadOnly Property Convert_TextBox_Nome_Atributo As Func(Of String, String)
+        Get
+            Return Function(Nome) String.Join(" ", If(Nome, "").Split({vbCr, vbLf, vbTab}, StringSplitOptions.RemoveEmptyEntries).Select(Function(Parte) Parte.Trim())).Trim()
+        End Get
+    End Property
+
     Private Sub FocusAddAndStartChecker()
         PART_Adicionar.Focus()
         ' The checker starts only after the screen is shown and Adicionar has focus.

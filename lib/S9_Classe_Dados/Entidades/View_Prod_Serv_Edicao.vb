@@ -56,4 +56,27 @@ Public Class View_Prod_Serv_Edicao
         End Set
     End Property
 
+    Private _Ordem_Prod_Serv As Integer
+    ''' <summary>The product (of the kind edition) the edition belongs to.</summary>
+    Public Property Ordem_Prod_Serv As Integer
+        Get
+            Return _Ordem_Prod_Serv
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Prod_Serv, value)
+        End Set
+    End Property
+
+    Private _Estoque_Inicial As Decimal
+    ''' <summary>The initial stock typed for the edition in the editions screen, put into the stock when written (not stored).</summary>
+    <System.ComponentModel.DataAnnotations.Schema.NotMapped>
+    Public Property Estoque_Inicial As Decimal
+        Get
+            Return _Estoque_Inicial
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Estoque_Inicial, value)
+        End Set
+    End Property
+
 End Class

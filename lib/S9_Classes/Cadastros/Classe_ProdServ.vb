@@ -798,6 +798,18 @@ Public Class Classe_ProdServ
     End Sub
 #End Region
 
+#Region "Edicoes"
+    ''' <summary>The editions of the current product (editions screen); Inicializa_Edicao starts it again.</summary>
+    Public ReadOnly Property Controlador_Edicoes As Classe_ProdServ_Edicoes
+
+    ''' <summary>Starts the editions of the product again, to be written with the other open dialogs (ctx_S9_Dialogo_Centralizado).</summary>
+    Public Sub Inicializa_Edicao()
+        If _Controlador_Edicoes IsNot Nothing Then S9_Funcoes.ctx_S9_Dialogo_Centralizado.Retirar(_Controlador_Edicoes)
+        _Controlador_Edicoes = New Classe_ProdServ_Edicoes
+        S9_Funcoes.ctx_S9_Dialogo_Centralizado.Registrar(_Controlador_Edicoes)
+    End Sub
+#End Region
+
 #Region "Faixas de quantidade"
     Private _Controlador_Precos_Faixa_Qtde As Classe_ProdServ_Precos_Faixa_Qtde
 
