@@ -45,6 +45,9 @@ Public Interface IImpressorasFiscais
     ''' <summary>The printer's own data (state, maker, model, serial number), read from it.</summary>
     Function Dados_Configuracao() As Dados_Resposta_ECF
 
+    ''' <summary>Prints the X reading (the day's totals so far, without closing the day).</summary>
+    Sub Leitura_X()
+
     ''' <summary>Prints the lines in the management report Indice.</summary>
     Sub Imprime_Gerencial(Indice As Integer, Linhas As IEnumerable(Of String))
 

@@ -98,6 +98,10 @@ Public Class Impressora_Fiscal
         Throw New ImpressoraFiscalException(SEM_IMPRESSORA)
     End Function
 
+    Public Sub Leitura_X() Implements IImpressorasFiscais.Leitura_X
+        Throw New ImpressoraFiscalException(SEM_IMPRESSORA)
+    End Sub
+
     Public Sub Imprime_Gerencial(Indice As Integer, Linhas As IEnumerable(Of String)) Implements IImpressorasFiscais.Imprime_Gerencial
         Throw New ImpressoraFiscalException(SEM_IMPRESSORA)
     End Sub
