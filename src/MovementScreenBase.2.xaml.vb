@@ -592,7 +592,7 @@ Partial Public MustInherit Class MovementScreenBase
             End If
 
 
-            Dim Campos_V As New Validacao.Campos_Validos
+            Dim Campos_V As New Campos_Validos(Me)
 
 
             If Not _Iniciado_Receber Then
@@ -706,13 +706,13 @@ Partial Public MustInherit Class MovementScreenBase
         Catch ex As S9_Classes.Exception_Financeiro_Caixa
             Ocultar_Tela(_Espera_Gravacao, 200, 0, True, Nothing, False)
             _Espera_Gravacao = Nothing
-            Dim Dialog_Res As Boolean?
+            Dim Dialog_Res As Dialogo
             Dialog_Res = Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção",
             ex.Message, New String() {"Abrir Caixa", "Cancelar"}, Cor_Fundo:=Tela_Saidas_V2_Cor_Alerta,
                                    Alinhamento_Mensagem:=TextAlignment.Center, Tamanho_Dialogo:=Tamanhos_Dialogo_Modal.Pequeno_Com_Titulo)
 
             Menu_Pai.Conteudo_Area_Trabalho.BorderThickness = New Thickness(0, 0, 0, 7)
-            If Dialog_Res Then
+            If Dialog_Res.Botao_Selecionado = "Abrir Caixa" Then
                 ' Abrir Caixa está Selecionado, faz algo
                 Retorna_Se_Tem_Alteracao_Dirty = False
             Else

@@ -152,7 +152,7 @@ Partial Public MustInherit Class MovementScreenBase
         ' Troca_Simplificada is true exactly when the operation is Devolucao_de_Cheques. In that
         ' case the cash, cheque, card and customer credit tabs are disabled, and the installment
         ' accounts are marked as forecast.
-        Dim Operacao_Aceita_Cheque As String = Ler_Codigo(Enumerador.Operacao_Entrada.Devolucao_de_Cheques)
+        Dim Operacao_Aceita_Cheque As String = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Entrada.Devolucao_de_Cheques)
 
         Dim Troca_Simplificada As Boolean = False
 
@@ -192,7 +192,7 @@ Partial Public MustInherit Class MovementScreenBase
         ' The payment menu is moved only while fields are editable. A cheque return jumps straight
         ' to index 1. Every other operation takes the first enabled item.
         If _UC_Recebimento_Pagamento.Campos_Habilitados = True Then
-            If Me.Controlador_Movimento.Linha.Tipo_Operacao = Ler_Codigo(Enumerador.Operacao_Entrada.Devolucao_de_Cheques) Then
+            If Me.Controlador_Movimento.Linha.Tipo_Operacao = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Entrada.Devolucao_de_Cheques) Then
                 _UC_Recebimento_Pagamento.Slider_Menu.SelectedIndex = 1
             Else
                 _UC_Recebimento_Pagamento.Slider_Menu.Seleciona_Primeiro_Disponivel()
@@ -400,7 +400,7 @@ Partial Public MustInherit Class MovementScreenBase
         Dim Tela_Documentos As DocumentRegistrationScreen = Me.Instanciar_Tela_Documentos
         Tela_Documentos.Controlador = New Classe_Documentos
         Tela_Documentos.Controlador.Controlador_Filtro = New Classe_Documentos_Filtros
-        AddHandler Tela_Documentos.Fechou_Tela, Sub(Objeto, E)
+        AddHandler Tela_Documentos.Fechou_Tela, Sub()
                                                 End Sub
         Tela_Documentos.Controlador.Controlador_Filtro.Ordem_Movimento = Me.Controlador_Movimento.Linha.Ordem
         Tela_Documentos.Exibir_Sem_Tela_Busca(Me.Tela_Raiz, Me.Tela_Em_Si, JaltaRio_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of Window)(Me, Nothing), True, Me.Menu_Pai)

@@ -209,7 +209,7 @@ Atualiza_Financeiro:
         _UC_Edita_Cli_For = New UC_Edita_Cli_For_Movimento(Tela_Raiz, Tela_Em_Si, Controlador_Movimento.Controlador_Cli_For.Linha.Ordem, Controlador_Movimento.Controlador_Cli_For, Ambiente.Estilo_Borda_Fundo_Modulos.Cadastros, Somente_Leitura)
         ' The callback runs on close whatever Deixar_Aba_Normal holds.
         AddHandler _UC_Edita_Cli_For.Fechou_Tela,
-            Sub(Deixar_Aba_Normal As Boolean)
+            Sub()
                 Callback()
             End Sub
 
@@ -247,7 +247,7 @@ Atualiza_Financeiro:
         AddHandler Tela_Cli_For_Novo.Gravou_Cli_For, AddressOf Adicionar_Cli_For
 
         AddHandler Tela_Cli_For_Novo.Fechou_Tela,
-            Sub(Deixar_Aba_Aberta As Boolean, MostrarFoco As Boolean)
+            Sub()
 
             End Sub
 

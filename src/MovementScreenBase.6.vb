@@ -39,7 +39,7 @@ Partial Public MustInherit Class MovementScreenBase
             End If
         End If
 
-        If Not Validar_Momento_Troca(If(Tipo = UC_Movimento_Troca_Vendedor.Tipo_Vendedor.Vendedor1, Tipo_Troca.Vendedor_1, Tipo_Troca.Vendedor_2),
+        If Not Validar_Momento_Troca(If(Tipo = UC_Movimento_Troca_Vendedor.Tipo_Vendedor.Vendedor1, Tipo_Troca.Vendedor1, Tipo_Troca.Vendedor2),
              If(Tipo = UC_Movimento_Troca_Vendedor.Tipo_Vendedor.Vendedor1, B_Trocar_Vendedor1, B_Trocar_Vendedor2)) Then Return False
 
         Return True
@@ -213,7 +213,7 @@ Partial Public MustInherit Class MovementScreenBase
                 ' This way nothing is edited during the Await.
                 Me.IsEnabled = False
 
-                Await Controlador_Movimento.Recalcula_Itens_A_Partir_De_Desconto_Acrescimo(_Controlador_Movimento.Linha.Entrada_Saida_Enum, Retorna_Objeto_Evento(), True)
+                Await Controlador_Movimento.Recalcula_Itens_A_Partir_De_Desconto_Acrescimo(_Controlador_Movimento.Entrada_Saida_Enum, Retorna_Objeto_Evento(), True)
 
                 ' An empty property name signals that all properties changed, so every binding on
                 ' the controller refreshes.
@@ -348,7 +348,7 @@ Partial Public MustInherit Class MovementScreenBase
             ' Codigo is read only inside the If, after Companhia_Seguradora is known not to be
             ' Nothing.
             If Controlador_Movimento.Entrada_Saida_Enum = S9_Ambiente.Enumerador.Movimento.Tipo_Movimento.Saida And Controlador_Movimento.Linha.Companhia_Seguradora IsNot Nothing Then
-                Call Controlador_Movimento.Controlador_Seguradora_Representante.Edita(Controlador_Movimento.Linha.Companhia_Seguradora.Codigo)
+                Call Controlador_Movimento.Controlador_Seguradora_Representante.Edita(Controlador_Movimento.Linha.Companhia_Seguradora)
             End If
 
             If Tentou Then
@@ -619,7 +619,7 @@ Partial Public MustInherit Class MovementScreenBase
     ''' <summary>
     ''' Evento Click para botão enviar ticket em PDF por email.
     ''' </summary>
-    Public Sub Enviar_Ticket_PDF_Email() Implements ITela_Movimento.Enviar_Ticket_PDF_Email, ITela_Pai_Menu_Fiscal.Enviar_Ticket_PDF_Email
+    Public Sub Enviar_Ticket_PDF_Email() Implements ITela_Movimento.Enviar_Ticket_PDF_Email
 
         B_Ticket_PDF_Email_MouseUp()
 

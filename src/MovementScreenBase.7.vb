@@ -40,7 +40,7 @@ Partial Public MustInherit Class MovementScreenBase
 
         Modulo_Animacoes.Exibir_Tela(_Tela, _Grid_Tela_Raiz_Principal, _Grid_Tela_Em_Si_Principal, True, 300, 0, True, Nothing, Nothing, True, Nothing)
 
-        Grava_Log_V2(Log.Enum.Acao_INTERMEDIARIO, "Abriu Tela de Enviar Ticket Email", True, True)
+        Grava_Log_V2(Log.Enum.Acao_INTERMEDIARIO.Operacionais, "Abriu Tela de Enviar Ticket Email", True, True)
     End Sub
 
     Private Sub Atualiza_Saidas_Em_Aberto()
@@ -95,10 +95,10 @@ Partial Public MustInherit Class MovementScreenBase
     Public Async Function Chamar_Tela_Dados_Cliente_Se_Necessario(Callback As Func(Of Task)) As Task
         If Me.Verificar_Dados_Cliente Then
             If Me.Controlador_Movimento.Controlador_Cli_For.Linha.Cliente_Balcao Then
-                Me.Edita_Cli_Balcao(AddressOf Await_Cli_Balcao)
+                Me.Edita_Cli_Balcao(Sub() Callback.Invoke())
 
             Else
-                Me.Edita_Cli_For(AddressOf Await_Cli_Balcao)
+                Me.Edita_Cli_For(Sub() Callback.Invoke())
             End If
 
         Else
@@ -141,7 +141,7 @@ Partial Public MustInherit Class MovementScreenBase
                                       End Sub
         Modulo_Animacoes.Exibir_Tela(_Tela, Me.Tela_Raiz, Me.Tela_Em_Si)
 
-        Grava_Log_V2(Log.Enum.Acao_INTERMEDIARIO, "Abriu tela de Editar cliente balcão", True, True)
+        Grava_Log_V2(Log.Enum.Acao_INTERMEDIARIO.Operacionais, "Abriu tela de Editar cliente balcão", True, True)
     End Sub
 
 
@@ -302,7 +302,7 @@ Partial Public MustInherit Class MovementScreenBase
 
             Dim _tela As New Tela_NFe_Complementar(Me.Controlador_Movimento, Me.Retorna_Objeto_Foco_Aba_Atual)
             Modulo_Animacoes.Exibir_Tela(_tela, Me.Tela_Raiz, Me.Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
-            Grava_Log_V2(Log.Enum.Acao_INTERMEDIARIO, "Abriu tela de NFe Complementar", True, True)
+            Grava_Log_V2(Log.Enum.Acao_INTERMEDIARIO.Operacionais, "Abriu tela de NFe Complementar", True, True)
         End If
     End Sub
 #End Region
@@ -420,7 +420,7 @@ Partial Public MustInherit Class MovementScreenBase
 
         AddHandler _Tela_Envio_NFe.Fechou_tela, AddressOf FocusActiveTabIfAvailable
 
-        Grava_Log_V2(Log.Enum.Acao_INTERMEDIARIO, "Enviou NFe. Número: " & Me.Controlador_Movimento.Controlador_Movimento_NFe.Linha.Numero, True, True)
+        Grava_Log_V2(Log.Enum.Acao_INTERMEDIARIO.Operacionais, "Enviou NFe. Número: " & Me.Controlador_Movimento.Controlador_Movimento_NFe.Linha.Numero, True, True)
 
         ' ShowDialog blocks, so the observations window is closed before the send screen appears.
         If Me.Controlador_Movimento.Controlador_Operacoes.Linha.Mostrar_Tela_NF Then
@@ -432,10 +432,6 @@ Partial Public MustInherit Class MovementScreenBase
     End Sub
 
     Private Async Sub Validar_Envio_Automatico_Apos_Autorizar_NFe_NFCe(Identificacao As Enumerador.Movimento.Identificacao_Documento, Container_Raiz As Grid, Tela_Envio As Tela_Enviar_NFe)
-        If TypeOf Me Is Tela_Faturamento Then
-            Exit Sub
-        End If
-
         ' The automatic save runs only for a non-interactive send with Situacao 1 that was
         ' authorized without error.
         If Not Tela_Envio.Situacao = 1 OrElse
@@ -520,7 +516,7 @@ Partial Public MustInherit Class MovementScreenBase
 
                     Modulo_Animacoes.Exibir_Tela(_tela, Me.Tela_Raiz, Me.Tela_Em_Si, True, 300, 0, True, AddressOf QueryReceiptAuthorizationDefault, Nothing, True, Nothing)
 
-                    Grava_Log_V2(Log.Enum.Acao_INTERMEDIARIO, "Buscou NFe. Número: " & Me.Controlador_Movimento.Controlador_Movimento_NFe.Linha.Numero, True, True)
+                    Grava_Log_V2(Log.Enum.Acao_INTERMEDIARIO.Operacionais, "Buscou NFe. Número: " & Me.Controlador_Movimento.Controlador_Movimento_NFe.Linha.Numero, True, True)
                 End If
 
             End If

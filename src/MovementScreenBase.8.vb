@@ -328,8 +328,8 @@ Partial Public MustInherit Class MovementScreenBase
                 ' A TaskCompletionSource accepts SetResult only once, so Fechou_tela must be
                 ' raised at most once per screen. A second raise would throw. Sent yields Nothing
                 ' and not sent yields 0, both as a completed task.
-                AddHandler Tela_Enviar.Fechou_tela, Sub(Enviou As Boolean)
-                                                        If Enviou = True Then
+                AddHandler Tela_Enviar.Fechou_tela, Sub()
+                                                        If Tela_Enviar.Nota_Autorizada Then
                                                             ncf.SetResult(Nothing)
                                                         Else
                                                             ncf.SetResult(0)

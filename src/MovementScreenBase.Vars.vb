@@ -418,7 +418,7 @@ Partial Public MustInherit Class MovementScreenBase
         If Callback Is Nothing Then
 
             'manda o limpar como default.
-            Call_Back = Sub(x) Novo(False)
+            Call_Back = Sub() Novo(False)
 
         Else
 

@@ -197,7 +197,7 @@ Partial Public Class DeliveryAddressView
                     CType(Data_Promessa, JaltaRioControls.JaltaRioTextBox).Mensagem_Erro = ex.Message
                     Campo = Data_Promessa
                 Case "Placa"
-                    _UC_Endereco_Entrega.Placa_Veiculo.Mensagem_Erro = ex.Message
+                    Placa_Veiculo.Mensagem_Erro = ex.Message
                     Campo = Placa_Veiculo
                 Case "Transportadora"
                     Busca_Transportadora_Frete.Mensagem_Erro = ex.Message
@@ -502,6 +502,18 @@ Partial Public Class DeliveryAddressView
         Frete_Selecionado = CType(Item_Lista.DataContext, View_Frete_Simples)
 
         Confirmar_Frete(Frete_Selecionado)
+    End Sub
+
+    ''' <summary>
+    ''' Makes the freight chosen (from the list or the carrier confirmed) the delivery's: its transport,
+    ''' carrier and value, and puts the value in the movement.
+    ''' </summary>
+    Private Sub Confirmar_Frete(Frete_Selecionado As View_Frete_Simples)
+        _Controlador_Movimento_Entrega.Transporte_Selecionado = Frete_Selecionado
+        If _Controlador_Movimento_Entrega.Linha IsNot Nothing Then _Controlador_Movimento_Entrega.Linha.Ordem_Frete = Frete_Selecionado.Ordem
+        If Frete_Selecionado.Tipo_Transporte = Ex_Enumeradores.Ler_Codigo(Tipo_Transporte.Transportadora) Then _Controlador_Movimento_Entrega.Detalhe_Transportadora.Valor_Salvar = Frete_Selecionado.Ordem_Frete
+        _Controlador_Movimento_Entrega.Valor_Frete_Selecionado = Frete_Selecionado.Valor_Frete
+        _Controlador_Movimento_Entrega.Gravar_Dados_Movimento()
     End Sub
 
 End Class

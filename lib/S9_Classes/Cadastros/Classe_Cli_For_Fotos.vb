@@ -45,4 +45,16 @@ Public Class Classe_Cli_For_Fotos
         End If
     End Sub
 
+    ''' <summary>Reads the photo of the customer/supplier given without holding the screen: its bytes, Nothing when it has none.</summary>
+    Public Function Buscar_FotoAsync(Cli_For As Cli_For) As Task(Of Byte())
+        Dim Ordem = If(Cli_For Is Nothing, 0, Cli_For.Ordem)
+        Return Task.Run(Function() As Byte()
+                            If Ordem = 0 Then Return Nothing
+                            Using Contexto As New S9DbContext(S9DbContext.Conexao)
+                                Dim Foto = Contexto.Set(Of Cli_For_Fotos)().Where(Function(F) F.Ordem_Cli_For = Ordem).Select(Function(F) F.Foto).FirstOrDefault()
+                                Return If(String.IsNullOrWhiteSpace(Foto), Nothing, Convert.FromBase64String(Foto))
+                            End Using
+                        End Function)
+    End Function
+
 End Class

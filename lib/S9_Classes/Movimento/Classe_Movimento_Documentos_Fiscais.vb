@@ -85,4 +85,20 @@ Public Class Classe_Movimento_Documentos_Fiscais
     End Function
 #End Region
 
+    ''' <summary>Reads the movement's (last) document of the kind given into Linha; False when it has none.</summary>
+    Public Overloads Function Acha1(Identificacao As S9_Ambiente.Enumerador.Movimento.Identificacao_Documento, Ordem_Movimento As Integer) As Boolean
+        Return Acha1(Modelo_De(Identificacao), Ordem_Movimento)
+    End Function
+
+    ''' <summary>The note model code of a kind of fiscal document ("" for a kind without one).</summary>
+    Public Shared Function Modelo_De(Identificacao As S9_Ambiente.Enumerador.Movimento.Identificacao_Documento) As String
+        Select Case Identificacao
+            Case S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.Cupom_Fiscal : Return Modelo_Cupom_Fiscal
+            Case S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.Nota_ao_Consumidor : Return Modelo_Nota_Consumidor
+            Case S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe, S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.Nota_Fiscal : Return "55"
+            Case S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFCe, S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFC_e, S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.FISCAL_NFCE : Return "65"
+            Case Else : Return ""
+        End Select
+    End Function
+
 End Class

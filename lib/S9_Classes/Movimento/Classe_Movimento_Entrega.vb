@@ -139,4 +139,32 @@ Public Class Classe_Movimento_Entrega
         MyBase.Gravar_Linha()
     End Sub
 
+#Region "Transportadora do cliente"
+    ''' <summary>The carrier linked to the customer/supplier of the key (its Ordem_Transportadora; 0 when none).</summary>
+    Public Function Existe_Transportadora_Atraves_Cli_For(Ordem_Cli_For As Integer) As Integer
+        Using Contexto As New S9DbContext(S9DbContext.Conexao)
+            Return Contexto.Set(Of Cli_For)().Where(Function(C) C.Ordem = Ordem_Cli_For).Select(Function(C) C.Ordem_Transportadora).FirstOrDefault()
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Makes the customer/supplier of the key its own carrier (its register becomes the carrier's) and
+    ''' the delivery's carrier; the error met, or "" when done.
+    ''' </summary>
+    Public Function Buscar_Transportadora_Erro(Ordem_Cli_For As Integer) As Task(Of String)
+        Try
+            Using Contexto As New S9DbContext(S9DbContext.Conexao)
+                Dim Pessoa = Contexto.Set(Of Cli_For)().FirstOrDefault(Function(C) C.Ordem = Ordem_Cli_For)
+                If Pessoa Is Nothing Then Return Task.FromResult("Cliente/Fornecedor não encontrado.")
+                Pessoa.Ordem_Transportadora = Pessoa.Ordem
+                Contexto.SaveChanges()
+            End Using
+            Detalhe_Transportadora.Valor_Salvar = Ordem_Cli_For
+            Return Task.FromResult("")
+        Catch ex As Exception
+            Return Task.FromResult(ex.Message)
+        End Try
+    End Function
+#End Region
+
 End Class
