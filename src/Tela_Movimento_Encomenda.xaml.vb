@@ -676,6 +676,34 @@ Partial Public Class Tela_Movimento_Encomendas
         tlaClienteFornecedor.Exibir_Sem_Tela_Busca(Tela_Raiz, Tela_em_Si, Visibility.Visible, , , , , Menu_Pai)
     End Sub
 
+    ''' <summary>
+    ''' The customer registered from the order becomes the order's customer.
+    ''' </summary>
+    Private Sub Tela_Cli_For_Gravou_Cli_For(ByVal Cli_For As Cli_For)
+        _Exibir_Comentarios_Gerente = True
+        Me.Controlador_Encomendas.Detalhe_Cli_For.Desabilita_Buscas = True
+        Me.Controlador_Encomendas.Detalhe_Cli_For.Valor_Chave = Cli_For.Codigo
+        Me.Controlador_Encomendas.Detalhe_Cli_For.Valor_Salvar = Cli_For.Ordem
+        Me.Controlador_Encomendas.Detalhe_Cli_For.Valor_Detalhe = Cli_For.Nome
+        Me.Controlador_Encomendas.Detalhe_Cli_For.Desabilita_Buscas = False
+    End Sub
+
+    Private Sub Tela_ClienteFornecedor_Fechou_Tela()
+        Me.TextBox_Produto_Codigo.Focus()
+    End Sub
+
+    ''' <summary>
+    ''' The product registered from the order becomes the order's product.
+    ''' </summary>
+    Private Sub Tela_Produtos_Gravou_Prod(Prod_Serv As Prod_Serv)
+        Me.TextBox_Produto_Codigo.Text = Prod_Serv.Codigo
+        TextBox_Produto_Codigo_LostFocus()
+    End Sub
+
+    Private Sub Tela_Produtos_Fechou_Tela()
+        Me.TextBox_Quantidade.Focus()
+    End Sub
+
     Private Sub B_Novo_Produto_Click(sender As Object, e As RoutedEventArgs) Handles B_Novo_Produto.Click
 
         If Not Classe_Segurancas.Consultar_Seguranca(Usuario_Atual.Instancia.Ordem, "Prod_Serv",

@@ -231,9 +231,9 @@ Partial Public Class UC_Movimento_Encomenda_Pedidos_Gerados
 
                     If Confirmacao Then
 
-                        Dim EmailView As New UC_Movimento_Visualiza_Email_Criado(Controlador_Encomendas_Entrada.Email_Enviado)
+                        Dim EmailView As New UC_Movimento_Visualiza_Email_Criado(Controlador_Encomendas_Entrada.Email_Enviado, "Encomendas", "Pedidos de Compra")
 
-                        AddHandler EmailView.Fechou_Tela,
+                        Dim Concluiu =
                             Sub(Enviou As Boolean)
 
                                 ' The controller sends only after the user confirms in the
@@ -260,6 +260,9 @@ Partial Public Class UC_Movimento_Encomenda_Pedidos_Gerados
                         ' When the text editor overlay closes, the edit mode is reset from the
                         ' permission, so without PERMITE_ALTERAR_EMAIL the text can still be
                         ' selected but not changed.
+                        AddHandler EmailView.Prosseguiu, Sub() Concluiu(True)
+                        AddHandler EmailView.Fechou, Sub() Concluiu(False)
+                        AddHandler EmailView.Loaded, Sub()
                         AddHandler EmailView.TXTextControl_Overlay.Fechou_Tela,
                         Sub()
 
@@ -270,8 +273,9 @@ Partial Public Class UC_Movimento_Encomenda_Pedidos_Gerados
                             End If
 
                         End Sub
+                                                     End Sub
 
-                        EmailView.Exibir_Sem_Tela_Busca(Tela_Pai.Tela_Raiz)
+                        S9_Funcoes.Modulo_Animacoes.Exibir_Tela(EmailView, Tela_Pai.Tela_Raiz, Tela_em_Si)
 
                         If String.IsNullOrEmpty(EmailAddress) Then
                             S9_Funcoes.Dialogo.Exibir(Tela_Pai.Tela_Raiz, _

@@ -236,7 +236,7 @@ Public Class UC_Busca_Encomendas
         _Busca_Avancada.Abrir_Selecao(Tela_Pai.Tela_Raiz, Tela_em_Si,
                                              (Date_Data_Encomenda),
                                              TextBox_Produto_Codigo.Text,
-                                             New Thickness(10, 10, 10, 10), TextBox_Produto_Codigo,,,, Tela_Busca_Avancada_Prod_Serv.Tipo_Busca.Produtos)
+                                             New Thickness(10, 10, 10, 10), TextBox_Produto_Codigo)
 
         ' On a pick that is not cancelled, the product code, order and name go into the order
         ' filter, and focus moves to the date.
@@ -277,7 +277,7 @@ Public Class UC_Busca_Encomendas
 
             Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "erro", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, _Controle_Focus)
 
-        Catch ex As Movimento.Codigo_Incompleto_Grade
+        Catch ex As S9_Excecao.Excecoes.Movimento.Codigo_Incompleto_Grade
             TextBox_Produto_Codigo.Mensagem_Erro = ex.Message
             ' This is the only place the grade flag is set. Each lookup clears it first, so it
             ' reflects just the last attempt.
