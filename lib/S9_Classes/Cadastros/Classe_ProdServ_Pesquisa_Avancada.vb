@@ -17,6 +17,7 @@ Public Class Classe_ProdServ_Pesquisa_Avancada
     Private _Tela As String = ""
     Private _Lista_Exportar As List(Of Prod_Serv)
     Private _Controlador_Configuracoes_Busca_Avancada As Classe_ProdServ_Configuracoes_Busca_Avancada
+    Private _Controlador_Filtro_Busca_Avancada As Classe_ProdServ_Filtros_Avancados
 
     ''' <summary>The lines of the time each step of a search took, when they are asked for.</summary>
     Public Event Tempos(Tempos As List(Of String))
@@ -35,7 +36,17 @@ Public Class Classe_ProdServ_Pesquisa_Avancada
         _Controlador_Configuracoes_Busca_Avancada = Nothing
     End Sub
 
-    Public ReadOnly Property Controlador_Filtro_Busca_Avancada As Classe_ProdServ_Filtros_Avancados
+    ''' <summary>The filters of the search (a screen may put filters of its own in their place, e.g. kept under its name).</summary>
+    Public Property Controlador_Filtro_Busca_Avancada As Classe_ProdServ_Filtros_Avancados
+        Get
+            Return _Controlador_Filtro_Busca_Avancada
+        End Get
+        Set(value As Classe_ProdServ_Filtros_Avancados)
+            _Controlador_Filtro_Busca_Avancada = value
+            Envia_Propriedade_Alterada("Controlador_Filtro_Busca_Avancada")
+            Envia_Propriedade_Alterada("Controlador_Filtro")
+        End Set
+    End Property
 
     ''' <summary>The filters of the kinds of item and classification (the same object as Controlador_Filtro_Busca_Avancada).</summary>
     Public ReadOnly Property Controlador_Filtro As Classe_ProdServ_Filtros
