@@ -117,4 +117,37 @@ Public Class View_Contagem_Estoque_Itens
         End Set
     End Property
 
+    Private _Ordem_Contagem_Estoque As Integer
+    ''' <summary>The stock count the item belongs to.</summary>
+    Public Property Ordem_Contagem_Estoque As Integer
+        Get
+            Return _Ordem_Contagem_Estoque
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Contagem_Estoque, value)
+        End Set
+    End Property
+
+    Private _Codigo As String
+    ''' <summary>The code of the product counted.</summary>
+    Public Property Codigo As String
+        Get
+            Return _Codigo
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo, value)
+        End Set
+    End Property
+
+    Private _Nome As String
+    ''' <summary>The name of the product counted.</summary>
+    Public Property Nome As String
+        Get
+            Return _Nome
+        End Get
+        Set(value As String)
+            SetProperty(_Nome, value)
+        End Set
+    End Property
+
 End Class
