@@ -46,4 +46,24 @@ Public Class Movimento_Ordem_Servico_Detalhe
         End Set
     End Property
 
+    Private _Empresa As Integer
+    Public Property Empresa As Integer
+        Get
+            Return _Empresa
+        End Get
+        Set(value As Integer)
+            SetProperty(_Empresa, value)
+        End Set
+    End Property
+
+    Private _Filial As Integer
+    Public Property Filial As Integer
+        Get
+            Return _Filial
+        End Get
+        Set(value As Integer)
+            SetProperty(_Filial, value)
+        End Set
+    End Property
+
 End Class

@@ -16,6 +16,11 @@ Public Class Classe_Movimento_Ordem_Servico
         MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
     End Sub
 
+    ''' <summary>The service order data read and written in the context given (the caller's).</summary>
+    Public Sub New(DbEntity As S9DbContext)
+        MyBase.New(DbEntity)
+    End Sub
+
     ''' <summary>The longest text each line of the order's descriptions (problems, services) takes.</summary>
     Public ReadOnly Property Tamanho_Maximo_Campos_String As Integer = 80
 

@@ -361,4 +361,9 @@ Public Class Classe_Saida_Tela_Ordem_Servico
         End Get
     End Property
 
+    ''' <summary>Frees the order's movement that reading it took for the current employee (Acha1), as a screen that only looked at it leaves.</summary>
+    Public Sub Libera_Movimento_Checkout()
+        If Linha IsNot Nothing AndAlso Linha.Ordem <> 0 Then Controlador_Checkout.Fechou_Movimento(Linha.Ordem)
+    End Sub
+
 End Class
