@@ -113,6 +113,19 @@ Partial Public Class Tela_Movimento_Saida
 
     End Sub
 
+    ''' <summary>
+    ''' The price typed becomes the unit price of the current item (changed by hand), and the sale is
+    ''' totalled again.
+    ''' </summary>
+    Private Sub Tela_Altera_Preco_Unitario_Fechou(Valor As Decimal)
+        Dim Item = Controlador_Movimento.Controlador_Itens.Linha
+        If Item Is Nothing Then Exit Sub
+        Item.Preco_Unitario = Valor
+        Item.Alterou_Preco = True
+        Controlador_Movimento.Calcula_Campos_Totalizadores(Nothing)
+        Controlador_Movimento.Movimento_Alterado = True
+    End Sub
+
     Private Sub Ver_Preco_Em_Outra_Tabela()
         If Not Tela_Em_Si.IsEnabled Then Exit Sub
         If Not Controlador_Movimento.Configuracoes_Movimento.ALTERA_TABELA_COM_PRODUTO Then
@@ -342,10 +355,10 @@ Partial Public Class Tela_Movimento_Saida
         Dim Gera_Log = Controlador_Movimento.Linha.Efetivado_Financeiro
 
         ' A non-Nothing status carries the failure message. Nothing means the copy succeeded.
-        Dim Status As IdealStatus = Await Controlador_Movimento.Efetua_Copia_Saida(Operacao, Orcamento, Apagar_Orcamento)
+        Dim Status As JaltaRio_Funcoes.JaltaRioStatus = Await Controlador_Movimento.Efetua_Copia_Saida(Operacao, Orcamento, Apagar_Orcamento)
 
         If Status IsNot Nothing Then
-            Exibir_Aviso("Atenção", Status.Mensagem, Retorna_Objeto_Foco_Atual)
+            Exibir_Dialogo("Atenção", Status.Mensagem, Retorna_Objeto_Foco_Aba_Atual())
             Exit Function
         End If
 

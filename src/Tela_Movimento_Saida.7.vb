@@ -93,7 +93,7 @@ Partial Public Class Tela_Movimento_Saida
 
     Private Sub Inicializar_Tela_Lancamento_Credito_Cliente_Empresa()
         ' B_Gravar is handed to the credit screen as its callback.
-        Dim Tela_Credito As New Tela_Lanc_Credito_Orcamento_Tela_Saida(AddressOf B_Gravar)
+        Dim Tela_Credito As New Tela_Lanc_Credito_Orcamento_Tela_Saida(B_Gravar)
         Tela_Credito.Tela_Pai = Me
 
         AddHandler Tela_Credito.Unloaded, AddressOf Fechou_Tela_Credito
@@ -118,6 +118,24 @@ Partial Public Class Tela_Movimento_Saida
     End Sub
 
 
+
+    ''' <summary>
+    ''' When the credit screen closes having written the customer's credit, the sale keeps it as its
+    ''' deposit (written with the sale); the focus goes back to the current tab.
+    ''' </summary>
+    Private Sub Fechou_Tela_Credito(sender As Object, e As RoutedEventArgs)
+        Dim Tela_Credito = DirectCast(sender, Tela_Lanc_Credito_Orcamento_Tela_Saida)
+        If Tela_Credito.Controlador.Linha.Ordem <> 0 Then
+            Controlador_Movimento.Linha.Ordem_Credito_Cli_For = Tela_Credito.Controlador.Linha.Ordem
+            Controlador_Movimento.Movimento_Alterado = True
+        End If
+        Retorna_Objeto_Foco_Aba_Atual()?.Focus()
+    End Sub
+
+    ''' <summary>The focus goes to the product code field of the items.</summary>
+    Public Sub Focar_Objeto_Codigo()
+        _UC_Movimento_Prod_Serv.UC_Movimento_Prod_Serv_Cabecalho.Busca_ProdServ.Focus()
+    End Sub
 
 #Region "Sincronismo"
     Private Sub Sincronizar_Base_Online_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles Sincronizar_Base_Online.MouseUp
@@ -144,6 +162,16 @@ Partial Public Class Tela_Movimento_Saida
         End If
     End Sub
 
+    ''' <summary>The post-save chain waiting while the tax burden notice is open.</summary>
+    Private _Chamada_Aviso_Carga_Tributaria As Chamadas_Assincronas_Args
+
+    ''' <summary>The tax burden notice closed: the post-save chain goes on.</summary>
+    Private Sub Acao_Aviso_Carga_Tributária()
+        Dim Chamada = _Chamada_Aviso_Carga_Tributaria
+        _Chamada_Aviso_Carga_Tributaria = Nothing
+        Chamada?.Chamar_Proxima()
+    End Sub
+
     Protected Overridable Sub Pos_Gravacao_Aviso_Carga_Tributaria(e As Chamadas_Assincronas_Args)
 
         Dim W_Lista_Nao_Cadastrada As IEnumerable(Of String)
@@ -165,6 +193,7 @@ Partial Public Class Tela_Movimento_Saida
             ' The Return means this method does not advance the chain while the notice is open.
             If W_Lista_Nao_Cadastrada.Count > 0 Then
                 W_Tela = New Tela_Aviso_Temporario_Funcionario("Produtos sem Carga Tributária", Texto, Classe_Avisos_Temporarios_Funcionarios.Avisos_Funcoes.Veio_da_Saida, True)
+                _Chamada_Aviso_Carga_Tributaria = e
                 AddHandler W_Tela.Fechou, AddressOf Acao_Aviso_Carga_Tributária
 
                 Modulo_Animacoes.Exibir_Tela(W_Tela, Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)

@@ -172,6 +172,79 @@ Public Class Classe_Movimento_Saida_Tela_Saida
     End Function
 #End Region
 
+#Region "Carga tributária"
+    ''' <summary>
+    ''' The products of the sale's items ("code - name") that have no tax burden: it is looked up by the
+    ''' product's NCM (by the NBS for a service), so one without it has none.
+    ''' </summary>
+    Public Function Verificar_Itens_Sem_Carga_Tributaria() As IEnumerable(Of String)
+        Dim Ordens = Controlador_Itens.Lista_Sem_Excluidos.Select(Function(I) I.Linha_Banco_Dados.Ordem_Prod_Serv.GetValueOrDefault()).Where(Function(O) O <> 0).Distinct().ToList()
+        If Ordens.Count = 0 Then Return New List(Of String)
+        Dim Servico = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Tipos_Prod_Serv.Servico))
+        Using Contexto As New S9DbContext(S9DbContext.Conexao)
+            Return Contexto.Set(Of Prod_Serv)().Where(Function(P) Ordens.Contains(P.Ordem) AndAlso If(P.Tipo = Servico, P.Ordem_NBS, P.Ordem_NCM) = 0).
+                            OrderBy(Function(P) P.Nome).ToList().Select(Function(P) P.Codigo & " - " & P.Nome).ToList()
+        End Using
+    End Function
+#End Region
+
+#Region "Sinal"
+    ''' <summary>The value of the customer's credit (deposit) made for this sale (Ordem_Credito_Cli_For; 0: none).</summary>
+    Public ReadOnly Property Valor_Sinal_Cliente As Decimal
+        Get
+            If Linha Is Nothing OrElse Linha.Ordem_Credito_Cli_For = 0 Then Return 0D
+            Dim Ordem_Credito = Linha.Ordem_Credito_Cli_For
+            Using Contexto As New S9DbContext(S9DbContext.Conexao)
+                Return If((From V In Contexto.Set(Of View_Financeiro_Credito)()
+                           Join C In Contexto.Set(Of Financeiro_Contas)() On V.Ordem_Financeiro_Contas Equals C.Ordem
+                           Where V.Ordem = Ordem_Credito
+                           Select CType(C.Valor_Total, Decimal?)).Sum(), 0D)
+            End Using
+        End Get
+    End Property
+#End Region
+
+#Region "Copiar saída"
+    ''' <summary>
+    ''' Copies the sale into a new sale, not written yet, of the operation given (the employee must be
+    ''' allowed to use it): the customer, salespeople, price table, notes and the items that pass their
+    ''' validation under it carry over. Apagar_Orcamento deletes the quote copied from (Orcamento: the
+    ''' sale copied is a quote). Returns Nothing when done, else why it was not (or which items stayed out).
+    ''' </summary>
+    Public Function Efetua_Copia_Saida(Operacao As Operacoes, Orcamento As Boolean, Apagar_Orcamento As Boolean) As Task(Of JaltaRio_Funcoes.JaltaRioStatus)
+        If Operacao Is Nothing Then Return Task.FromResult(New JaltaRio_Funcoes.JaltaRioStatus("A operação escolhida não foi encontrada."))
+        If Linha Is Nothing OrElse Linha_Nova Then Return Task.FromResult(New JaltaRio_Funcoes.JaltaRioStatus("Encontre ou grave uma " & Entrada_Saida_Minusculo & "."))
+        Try
+            Verificar_Operacao_Liberada_Funcionario(Operacao.Ordem)
+            Dim Origem = Linha
+            Dim Itens = Controlador_Itens.Lista_Sem_Excluidos.ToList()
+            Nova_Linha()
+            JaltaRio_Funcoes.Objetos.Transfere_Dados(Origem, Linha, Nothing, Campos_Copiados_Saida, True)
+            If Not Controlador_Operacoes.Acha1_Movimento_Ordem(Operacao.Ordem) Then
+                Throw New Campo_Incorreto("Operação", "A operação '" & Operacao.Nome & "' não é uma operação de " & Entrada_Saida_Minusculo & ".")
+            End If
+            Inicia_Cli_For(Origem.Ordem_Cli_For)
+            Dim Recusados = Importar_Itens(Itens, Nothing)
+            If Orcamento AndAlso Apagar_Orcamento Then
+                Dim Controlador_Orcamento As New Classe_Movimento_Saida_Tela_Saida(True)
+                If Controlador_Orcamento.Acha1(CLng(Origem.Ordem)) Then Controlador_Orcamento.Apagar_Linha()
+            End If
+            Trocou_Operacao = True
+            Movimento_Alterado = True
+            Avisar_Operacao_Trocada()
+            If Recusados.Count = 0 Then Return Task.FromResult(Of JaltaRio_Funcoes.JaltaRioStatus)(Nothing)
+            Return Task.FromResult(New JaltaRio_Funcoes.JaltaRioStatus("Itens não copiados:" & vbCrLf &
+                String.Join(vbCrLf, Recusados.Select(Function(R) R.Key.Linha_Banco_Dados.Codigo & " - " & R.Key.Linha_Banco_Dados.Nome & ": " & R.Value.Message))))
+        Catch ex As Exception
+            Return Task.FromResult(New JaltaRio_Funcoes.JaltaRioStatus(ex.Message))
+        End Try
+    End Function
+
+    ''' <summary>The fields of a sale its copy keeps.</summary>
+    Public Shared ReadOnly Property Campos_Copiados_Saida As String() = {"Ordem_Cli_For", "Ordem_Vendedor1", "Ordem_Vendedor2", "Ordem_Comissionado", "Ordem_Tabela_Preco",
+                                                                         "Observacao", "Observacao_Fiscal", "Modelo_Nota", "Indicador_Presencial", "Natureza_Movimento", "Finalidade"}
+#End Region
+
     Public Overrides ReadOnly Property Entrada_Saida_Enum As Tipos_Operacao
         Get
             Return Tipos_Operacao.Saida
