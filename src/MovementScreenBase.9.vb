@@ -403,4 +403,49 @@ Partial Public MustInherit Class MovementScreenBase
     End Sub
 #End Region
 
+#Region "Espera e tarefas"
+    Private _Espera_Detalhada As Espera_Circular
+
+    ''' <summary>Shows the screen's wait indicator with a title and a detail line (an item's code, a document's number) while a long job runs.</summary>
+    Public Sub Mostrar_Espera_Detalhada(Texto As String, Optional Detalhe As Object = Nothing)
+        If _Espera_Detalhada Is Nothing Then
+            _Espera_Detalhada = New Espera_Circular
+            Modulo_Animacoes.Exibir_Tela(_Espera_Detalhada, Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
+        End If
+        _Espera_Detalhada.Mensagem.Text = Texto
+        _Espera_Detalhada.Mensagem_Auxilixar.Text = If(Detalhe Is Nothing, "", Detalhe.ToString())
+    End Sub
+
+    ''' <summary>Hides the wait indicator of Mostrar_Espera_Detalhada.</summary>
+    Public Sub Fechar_Espera_Detalhada()
+        If _Espera_Detalhada Is Nothing Then Exit Sub
+        Modulo_Animacoes.Ocultar_Tela(_Espera_Detalhada, 200, 0, True, Nothing, False)
+        _Espera_Detalhada = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' Runs the action once the screen has drawn what it shows now (the wait indicator): it is queued
+    ''' on the screen's dispatcher; an exception of the action comes out at the Await.
+    ''' </summary>
+    Public Function Executar_Acao_Assincrona(Acao As Action) As Task
+        Return Dispatcher.InvokeAsync(Acao, System.Windows.Threading.DispatcherPriority.Background).Task
+    End Function
+
+    ''' <summary>Shows the wait indicator, runs the function as Executar_Acao_Assincrona does, hides the indicator and gives the result.</summary>
+    Public Async Function Executar_Funcao_Assincrona_Aguarde(Of T)(Funcao As Func(Of T)) As Task(Of T)
+        Mostrar_Espera_Detalhada("Aguarde...")
+        Try
+            Return Await Dispatcher.InvokeAsync(Funcao, System.Windows.Threading.DispatcherPriority.Background).Task
+        Finally
+            Fechar_Espera_Detalhada()
+        End Try
+    End Function
+
+    ''' <summary>Reads the movement of the key again on the screen (after a change made elsewhere); with Descartar_Alteracoes the screen's unsaved changes are dropped.</summary>
+    Public Sub Reabrir_Movimento(Ordem As Integer, Optional Volta_Primeira_Aba As Boolean = True, Optional Descartar_Alteracoes As Boolean = False)
+        If Descartar_Alteracoes Then Controlador_Movimento.Movimento_Alterado = False
+        Editar(Ordem, Volta_Primeira_Aba, 0, True)
+    End Sub
+#End Region
+
 End Class

@@ -690,6 +690,7 @@ Public MustInherit Class Classe_Movimento
         ' The row keeps who held the movement when it was read (the screen decides by it); the
         ' current employee takes it now when it was free, or waits in its queue.
         Controlador_Checkout.Tomar_Movimento(Linha.Ordem)
+        Guardar_Linha_Original()
         If Linha.Ordem_Filial <> 0 AndAlso Controlador_Operacoes IsNot Nothing Then RaiseEvent Concluiu_Acha1_Operacao()
         Movimento_Alterado = False
         Return True
@@ -730,6 +731,7 @@ Public MustInherit Class Classe_Movimento
             If _Controlador_Documentos_Fiscais IsNot Nothing Then _Controlador_Documentos_Fiscais.Gravar_Nota_Consumidor(Linha.Ordem)
             If _Controlador_DAV IsNot Nothing Then _Controlador_DAV.Gravar(Linha.Ordem)
             Movimento_Alterado = False
+            Guardar_Linha_Original()
         Catch ex As Exception
             RaiseEvent Gravacao_Concluida(ex)
             Exit Sub
@@ -1403,6 +1405,22 @@ Public MustInherit Class Classe_Movimento
             Return _Controlador_Movimento_SAT
         End Get
     End Property
+#End Region
+
+#Region "Linha original"
+    Private _Linha_Original As Movimento
+
+    ''' <summary>A copy of the movement as it was last read or written (the screen reopens it by its key).</summary>
+    Public ReadOnly Property Linha_Original As Movimento
+        Get
+            Return If(_Linha_Original, Linha)
+        End Get
+    End Property
+
+    Private Sub Guardar_Linha_Original()
+        _Linha_Original = New Movimento
+        JaltaRio_Funcoes.Objetos.Transfere_Dados(Linha, _Linha_Original, {"Detalhe_Descontos_Sobre_Itens"}, Nothing, True)
+    End Sub
 #End Region
 
 End Class

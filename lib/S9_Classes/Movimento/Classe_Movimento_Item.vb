@@ -451,6 +451,21 @@ Public MustInherit Class Classe_Movimento_Item
             Return Lista_Produtos_Sem_Excluidos.Where(Function(I) I.Linha_Banco_Dados.Estoque_Efetivado = 0).ToList()
         End Get
     End Property
+    ''' <summary>
+    ''' Gives the items entered without sellers or commissioned person the movement's current ones
+    ''' (those new items get: Inicializa_Padroes_Linha), so every item's commission goes to someone;
+    ''' run after items are imported or the movement's sellers change.
+    ''' </summary>
+    Public Sub Recalcular_Comissao_Itens()
+        For Each Item In Lista_Sem_Excluidos
+            With Item.Linha_Banco_Dados
+                If .Ordem_Vendedor = 0 AndAlso _Padrao_Vendedor_1 <> 0 Then .Ordem_Vendedor = _Padrao_Vendedor_1 : .Codigo_Vendedor = _Padrao_Codigo_Vendedor_1 : .Nome_Vendedor = _Padrao_Nome_Vendedor_1
+                If .Ordem_Vendedor2 = 0 AndAlso _Padrao_Vendedor_2 <> 0 Then .Ordem_Vendedor2 = _Padrao_Vendedor_2 : .Codigo_Vendedor2 = _Padrao_Codigo_Vendedor_2 : .Nome_Vendedor2 = _Padrao_Nome_Vendedor_2
+                If .Ordem_Comissionado = 0 AndAlso _Padrao_Comissionado <> 0 Then .Ordem_Comissionado = _Padrao_Comissionado : .Codigo_Comissionado = _Padrao_Codigo_Comissionado
+            End With
+        Next
+    End Sub
+
 #End Region
 
 End Class
