@@ -41,7 +41,7 @@ Partial Public Class Tela_Rel_Ultima_Compra_Produtos
             Await Controlador.Pesquisar_Ultimas_Compras()
 
             Dim acao As String = "Imprimiu relatório - " & Ex_Enumeradores.Ler_Nome([Enum]:=Controlador.Tipo)
-            Escrever(Modulo:=S9_Classe_Dados.Util.Log.Enum.Modulo.Servicos_Telas, Tela:=S9_Classe_Dados.Util.Log.Enum.Telas.Tela_Rel_Ultima_Compra_Produtos, Acao:=S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir_Relatorio, Observacao:=acao)
+            Escrever(Modulo:=S9_Classe_Dados.Util.Log.Enum.Modulo.Servicos_Telas, Telas:=S9_Classe_Dados.Util.Log.Enum.Telas.Tela_Rel_Ultima_Compra_Produtos, Acao:=S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir_Relatorio, Descricao:=acao)
 
             'retorno foco
             Relatorio.Retorno_Foco = btnImprimir

@@ -264,7 +264,7 @@ Public Class Tela_Rel_Ultima_Compra_Produtos
 
 
     Private Async Sub btnImprimir_Click() Handles btnImprimir.Click
-
+        Botao_Imprimir(btnImprimir, Nothing)
     End Sub
 
 #End Region

@@ -122,6 +122,7 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Livro de Ponto", "Livro_Ponto", Function() New Tela_Rel_Livro_Ponto)
         Entrada(SubMenu_Relatorios, "Funcionários", "Relatorio_Funcionarios", Function() New Tela_Rel_Funcionarios)
         Entrada(SubMenu_Relatorios, "Vales de Funcionários", "Relatorio_Vales_Funcionarios", Function() New Tela_Rel_Vales_De_Funcionarios)
+        Entrada(SubMenu_Relatorios, "Última Compra dos Produtos", "Relatorio_Ultima_Compra_Produtos", Function() New Tela_Rel_Ultima_Compra_Produtos)
         Entrada(SubMenu_Relatorios, "Plano de Contas", "Relatorio_Plano_Contas", Function() New Tela_Rel_Plano_Contas)
         Entrada(SubMenu_Relatorios, "Resumo Geral", "Relatorio_Resumo_Geral", Function() New Tela_Rel_Resumo_Geral)
         Entrada(SubMenu_Relatorios, "Vendas em Várias Filiais", "Relatorio_Vendas_Varias_Filiais", Function() New Tela_Rel_Vendas_Varias_Filiais)
