@@ -67,10 +67,5 @@ Partial Public Class AccountsSearchScreen
     End Sub
 #End Region
 
-    ''' <summary>
-    ''' This is the only Public element field here, so it is visible outside the assembly; narrowing
-    ''' it to Friend may break callers elsewhere.
-    ''' </summary>
-    Public WithEvents Valor_Situacoes_Em_Aberto As JaltaRioCheckBox
 
 End Class

@@ -271,7 +271,7 @@ Partial Public Class AccountsSearchScreen
 
         ' Inactive card administrators are kept out of the lookup. The current text seeds the
         ' search.
-        Controlador.Pesquisa_Filtro.Detalhe_Adm_Cartao.Selecionar(Tela_Raiz_Contas_Rec_Busca, Tela_Em_Si_Contas_Rec_Busca, "Cartões - Busca", Adm_Cartao_Busca, Filtro_Inicial:=Function(F As S9_Classe_Dados.View_Administradoras_Cartao) Not F.Inativo,
+        Controlador.Pesquisa_Filtro.Detalhe_Adm_Cartao.Selecionar(Tela_Raiz_Contas_Rec_Busca, Tela_Em_Si_Contas_Rec_Busca, "Cartões - Busca", Adm_Cartao_Busca, Filtro_Inicial:=Function(F As S9_Classe_Dados.Administradoras_Cartao) Not F.Inativo,
                                                                   Valor_Inicial_Busca:=Adm_Cartao_Busca.Text, Top_Preenchimento_Automatico:=True)
 
     End Sub

@@ -74,7 +74,7 @@ Public Class Classe_Financeiro_Contas_Filtros_v2
     Public Property Somente_Cheque_A_Vista As Boolean
     ''' <summary>With Lista_Cheques_Carnes: only the open ones of the cheques read.</summary>
     Public Property Somente_Cheques_Em_Aberto As Boolean
-    ''' <summary>The CMC-7 keys of the cheques read; when not empty only they are searched.</summary>
+    ''' <summary>The CMC-7 keys of the cheques read, or the numbers of the carnê slips read; when not empty only they are searched.</summary>
     Public Property Lista_Cheques_Carnes As New List(Of String)
     ''' <summary>Leaves out the card accounts settled automatically.</summary>
     Public Property Exclui_Cartao_Baixa_Automatica As Boolean
@@ -181,7 +181,13 @@ Public Class Classe_Financeiro_Contas_Filtros_v2
     Public Function Aplicar(Consulta As IQueryable(Of Financeiro_Contas)) As IQueryable(Of Financeiro_Contas)
         If Lista_Cheques_Carnes.Count > 0 Then
             Dim Chaves = Lista_Cheques_Carnes.ToList()
-            Consulta = Consulta.Where(Function(C) Chaves.Contains(C.Cheque_Chave_Unica))
+            ' A carnê slip is read as its account's number; a cheque's CMC-7 key is too long to be one.
+            Dim Ordens As New List(Of Integer)
+            For Each Chave In Chaves
+                Dim Ordem As Integer
+                If Integer.TryParse(Chave, Ordem) Then Ordens.Add(Ordem)
+            Next
+            Consulta = Consulta.Where(Function(C) Chaves.Contains(C.Cheque_Chave_Unica) OrElse Ordens.Contains(C.Ordem))
             If Somente_Cheques_Em_Aberto Then
                 Dim Aberto = Codigo(Situacao_Conta.Em_Aberto)
                 Consulta = Consulta.Where(Function(C) C.Situacao = Aberto)
