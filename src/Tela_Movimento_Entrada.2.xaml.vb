@@ -37,7 +37,7 @@ Partial Public Class Tela_Movimento_Entrada
         Await Modulo_Animacoes.Exibir_TelaAsync(Espera, Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Nothing, True, Nothing)
 
         Try
-            Await Controlador_Movimento.Gravar_Linha()
+            Controlador_Movimento.Gravar_Linha()
             ' Cleared only after a successful save; if Gravar_Linha throws, Importando_XML stays
             ' True.
             Controlador_Movimento.Importando_XML = False

@@ -1264,7 +1264,7 @@ Public Class Tela_Movimento_Entrada
     ''' Async Sub: callers do not wait for it. Items that fail are returned with their exceptions
     ''' and listed afterwards. The items that did import remain.
     ''' </summary>
-    Private Async Sub Importar_Itens_Entrada(Lista_Itens As IEnumerable(Of Movimento_Item), Cli_For As View_Cli_For_Movimento)
+    Private Async Sub Importar_Itens_Entrada(Lista_Itens As IEnumerable(Of Movimento_Item), Cli_For As Cli_For)
 
         Me.Mostrar_Espera_Detalhada("Importando itens...", Controlador_Movimento.Controlador_Itens.Linha.Codigo)
 
@@ -2529,7 +2529,7 @@ Public Class Tela_Movimento_Entrada
 
         ' Empty or zero numbers are not checked. If the number is already used, focus goes to the
         ' series field after the warning.
-        If Me.Numero_NFe_Entrada.Valor IsNot Nothing AndAlso Me.Numero_NFe_Entrada.Valor <> 0 Then
+        If Me.Numero_NFe_Entrada.Valor <> 0 Then
 
             Try
 

@@ -1,3 +1,4 @@
+Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Classe_Dados
 Imports S9_Ambiente.Enumerador
 Imports S9_Ambiente.Enumerador.Movimento.Telas
@@ -126,6 +127,132 @@ Public Class Classe_Movimento_Entrada_Tela_Entrada
         If Gravar Then Copia.Gravar_Linha()
         Retorno.Movimento = Copia
         Return Retorno
+    End Function
+#End Region
+
+#Region "Nota de terceiro"
+    ''' <summary>The kind of fiscal document of the supplier's own note (the note the goods came with).</summary>
+    Public Const Tipo_Documento_Terceiro As String = "T"
+
+    Private _Nota_Terceiro As Movimento_Documentos_Fiscais
+
+    ''' <summary>The supplier's note of the entry: number, series, model, access key and issue date (read with the entry).</summary>
+    Public ReadOnly Property Nota_Terceiro As Movimento_Documentos_Fiscais
+        Get
+            Dim Ordem_Movimento = If(Linha Is Nothing, 0, Linha.Ordem)
+            If _Nota_Terceiro Is Nothing OrElse (_Nota_Terceiro.Ordem_Movimento <> Ordem_Movimento AndAlso _Nota_Terceiro.Ordem <> 0) Then
+                Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+                    _Nota_Terceiro = If(Contexto.Set(Of Movimento_Documentos_Fiscais)().AsNoTracking().FirstOrDefault(Function(D) D.Ordem_Movimento = Ordem_Movimento AndAlso D.Tipo_Documento = Tipo_Documento_Terceiro AndAlso Ordem_Movimento <> 0),
+                                        New Movimento_Documentos_Fiscais With {.Ordem_Movimento = Ordem_Movimento, .Tipo_Documento = Tipo_Documento_Terceiro})
+                End Using
+            End If
+            Return _Nota_Terceiro
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Writes the supplier's note of the written entry; with Validar the number and model are required, the
+    ''' access key has 44 digits and agrees with the issue date, and the number is not in another entry of the supplier.
+    ''' </summary>
+    Public Sub Gravar_Dados_Nota_Terceiro(Validar As Boolean)
+        If Linha Is Nothing OrElse Linha.Ordem = 0 Then Throw New Campo_Incorreto("Nota", "Grave a entrada antes de gravar a nota do fornecedor.")
+        Dim Nota = Nota_Terceiro
+        If Validar Then
+            If String.IsNullOrWhiteSpace(Nota.Numero) Then Throw New Campo_Incorreto("Nota", "Informe o número da nota.")
+            If String.IsNullOrWhiteSpace(Nota.Modelo) Then Throw New Campo_Obrigatorio_Branco("Modelo")
+            If Nota.Data_Emissao Is Nothing Then Throw New Campo_Obrigatorio_Branco("Data de Emissão")
+            If Not String.IsNullOrWhiteSpace(Nota.Chave_Acesso) AndAlso Not Chave_Acesso_Valida(Nota.Chave_Acesso) Then Throw New Campo_Incorreto("Chave NF-e", "A chave de acesso deve ter 44 dígitos.")
+            Dim Msg = Validar_Data_Emissao_Atraves_Chave_Nota_Terceiro()
+            If Not String.IsNullOrEmpty(Msg) Then Throw New Campo_Incorreto("Data de Emissão", Msg)
+            Verificar_Numero_Nota_Ja_Utilizado(Nota.Numero)
+        End If
+        Nota.Ordem_Movimento = Linha.Ordem
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            If Nota.Ordem = 0 Then
+                Contexto.Set(Of Movimento_Documentos_Fiscais)().Add(Nota)
+            Else
+                Contexto.Set(Of Movimento_Documentos_Fiscais)().Attach(Nota)
+                Contexto.Entry(Nota).State = Data.Entity.EntityState.Modified
+            End If
+            Contexto.SaveChanges()
+        End Using
+    End Sub
+
+    ''' <summary>Whether the access key has its 44 digits.</summary>
+    Public Shared Function Chave_Acesso_Valida(Chave As String) As Boolean
+        Return Chave IsNot Nothing AndAlso Chave.Length = 44 AndAlso Chave.All(Function(C) Char.IsDigit(C))
+    End Function
+
+    ''' <summary>Why the issue date disagrees with the year and month the access key carries ("" when it agrees or either is missing).</summary>
+    Public Function Validar_Data_Emissao_Atraves_Chave_Nota_Terceiro() As String
+        Return Data_Emissao_Contra_Chave(Nota_Terceiro.Chave_Acesso, Nota_Terceiro.Data_Emissao)
+    End Function
+
+    ''' <summary>The check of Validar_Data_Emissao_Atraves_Chave_Nota_Terceiro: digits 3 to 6 of the key are the issue's year and month (YYMM).</summary>
+    Public Shared Function Data_Emissao_Contra_Chave(Chave As String, Data_Emissao As Date?) As String
+        If Data_Emissao Is Nothing OrElse Not Chave_Acesso_Valida(Chave) Then Return ""
+        If Chave.Substring(2, 4) = Data_Emissao.Value.ToString("yyMM") Then Return ""
+        Return "A data de emissão (" & Data_Emissao.Value.ToString("MM/yyyy") & ") não confere com a chave de acesso (" & Chave.Substring(4, 2) & "/20" & Chave.Substring(2, 2) & ")."
+    End Function
+
+    ''' <summary>Refuses (Campo_Incorreto on "Nota") a note number the supplier already has in another entry.</summary>
+    Public Sub Verificar_Numero_Nota_Ja_Utilizado(Numero As String)
+        If String.IsNullOrWhiteSpace(Numero) OrElse Linha Is Nothing OrElse Linha.Ordem_Cli_For = 0 Then Exit Sub
+        Dim Ordem = Linha.Ordem, Fornecedor = Linha.Ordem_Cli_For, Serie = If(Nota_Terceiro.Serie, "")
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Outra = (From D In Contexto.Set(Of Movimento_Documentos_Fiscais)()
+                         Join M In Contexto.Set(Of Movimento)() On D.Ordem_Movimento Equals M.Ordem
+                         Where D.Tipo_Documento = Tipo_Documento_Terceiro AndAlso D.Numero = Numero AndAlso (D.Serie = Serie OrElse Serie = "") AndAlso
+                               M.Ordem_Cli_For = Fornecedor AndAlso M.Ordem <> Ordem
+                         Select M.Sequencia).ToList()
+            If Outra.Count > 0 Then Throw New Campo_Incorreto("Nota", "A nota " & Numero & " deste fornecedor já foi lançada na entrada " & Outra.First() & ".")
+        End Using
+    End Sub
+#End Region
+
+#Region "Conta do fornecedor"
+    ''' <summary>
+    ''' Once the entry's own NF-e is sent, writes the entry's payment (its payables to the supplier) when it is not
+    ''' effected yet, and marks the entry's financial part effected.
+    ''' </summary>
+    Public Shared Function Gera_Conta(Controlador As Classe_Movimento) As Task
+        If Controlador Is Nothing OrElse Controlador.Linha Is Nothing OrElse Controlador.Linha.Ordem = 0 Then Return Task.CompletedTask
+        Dim Efetivado = If(String.IsNullOrEmpty(Controlador.Linha.Efetivado_Financeiro), "False", Controlador.Linha.Efetivado_Financeiro)
+        If CBool(Efetivado) Then Return Task.CompletedTask
+        Controlador.Controlador_Formas_Recebimento_Pagamento.Gravar_Linha()
+        Controlador.Linha.Efetivado_Financeiro = "True"
+        Controlador.Gravar_Linha()
+        Return Task.CompletedTask
+    End Function
+#End Region
+
+#Region "Arquivo de transferência"
+    ''' <summary>
+    ''' Brings in the items of a transfer file (Arquivo_Transferencia, written by the sending branch) chosen by the
+    ''' user, each validated as one typed; returns the items refused with why (Nothing when no file was chosen).
+    ''' </summary>
+    Public Function Importar_Arquivo_Transferencia() As Task(Of Dictionary(Of Movimento_Item, Exception))
+        Dim Dialogo As New Microsoft.Win32.OpenFileDialog With {.Filter = "Arquivo Transferência (*.ts9) | *.ts9"}
+        If Dialogo.ShowDialog() <> True Then Return Task.FromResult(Of Dictionary(Of Movimento_Item, Exception))(Nothing)
+        Dim Arquivo = Arquivo_Transferencia.Ler(Dialogo.FileName)
+        Dim Itens As New List(Of Movimento_Item)
+        For Each Linha_Arquivo In Arquivo.Itens
+            Dim Item = Controlador_Itens.Instanciar_Linha()
+            With Item.Linha_Banco_Dados
+                .Ordem_Prod_Serv = Linha_Arquivo.Ordem_Prod_Serv
+                .Codigo = Linha_Arquivo.Codigo
+                .Nome = Linha_Arquivo.Nome
+                .Tipo = Linha_Arquivo.Tipo
+                .Ordem_Cor = Linha_Arquivo.Ordem_Cor
+                .Ordem_Tamanho = Linha_Arquivo.Ordem_Tamanho
+                .Ordem_Edicao = Linha_Arquivo.Ordem_Edicao
+            End With
+            Item.Controlador_Movimento_Item = Controlador_Itens
+            Item.Preco_Unitario = Linha_Arquivo.Preco_Unitario
+            Item.Quantidade = Linha_Arquivo.Quantidade
+            Itens.Add(Item)
+        Next
+        Return Task.FromResult(Importar_Itens(Itens, Nothing))
     End Function
 #End Region
 

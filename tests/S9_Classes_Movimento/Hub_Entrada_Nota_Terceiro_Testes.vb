@@ -1,0 +1,35 @@
+Imports System.IO
+Imports S9_Classes
+Imports Xunit
+
+Public Class Hub_Entrada_Nota_Terceiro_Testes
+
+    <Fact>
+    Public Sub Data_De_Emissao_Confere_Com_Ano_E_Mes_Da_Chave()
+        Dim Chave = "35" & "2403" & New String("1"c, 38)
+        Assert.Equal("", Classe_Movimento_Entrada_Tela_Entrada.Data_Emissao_Contra_Chave(Chave, New Date(2024, 3, 15)))
+        Assert.NotEqual("", Classe_Movimento_Entrada_Tela_Entrada.Data_Emissao_Contra_Chave(Chave, New Date(2024, 4, 1)))
+        Assert.Equal("", Classe_Movimento_Entrada_Tela_Entrada.Data_Emissao_Contra_Chave("123", New Date(2024, 4, 1)))
+    End Sub
+
+    <Fact>
+    Public Sub Produto_De_Outro_Fornecedor_So_Quando_O_Cadastro_Nomeia_Fornecedores()
+        Assert.False(Classe_Movimento_Item_Entrada_Tela_Entrada.Fornecedor_Diferente(New List(Of Integer), 5))
+        Assert.False(Classe_Movimento_Item_Entrada_Tela_Entrada.Fornecedor_Diferente(New List(Of Integer) From {4, 5}, 5))
+        Assert.True(Classe_Movimento_Item_Entrada_Tela_Entrada.Fornecedor_Diferente(New List(Of Integer) From {4}, 5))
+    End Sub
+
+    <Fact>
+    Public Sub Arquivo_De_Transferencia_Lido_Traz_Os_Itens_Gravados()
+        Dim Arquivo As New Arquivo_Transferencia With {.Ordem_Filial_Origem = 2, .Sequencia = 125}
+        Arquivo.Itens.Add(New Arquivo_Transferencia.Item With {.Ordem_Prod_Serv = 9, .Codigo = "A1", .Ordem_Cor = 3, .Quantidade = 2.5D, .Preco_Unitario = 10})
+        Dim Fluxo As New MemoryStream
+        Arquivo.Gravar(Fluxo)
+        Fluxo.Position = 0
+        Dim Lido = Arquivo_Transferencia.Ler(Fluxo)
+        Assert.Equal(125, Lido.Sequencia)
+        Assert.Equal(9, Lido.Itens.Single().Ordem_Prod_Serv)
+        Assert.Equal(2.5D, Lido.Itens.Single().Quantidade)
+    End Sub
+
+End Class
