@@ -98,7 +98,7 @@ Partial Public Class UC_Rel_Entradas_Saidas_Geral
 
         ' When a record is chosen, focus goes to the start date passed in by the caller; on cancel
         ' it goes back to the client/supplier field.
-        _Pesquisa_Fornecedor_Cliente.Abrir_Selecao(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Retorno_Foco, Texto_Inicial, New Thickness(10, 40, 10, 40), Retorno_Foco_Cancelamento, Tela_Pai:=Tela_Pai.Botoes_Controle_Tela.Mostrar_Chanfro)
+        _Pesquisa_Fornecedor_Cliente.Abrir_Selecao(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Retorno_Foco, Texto_Inicial, New Thickness(10, 40, 10, 40), Retorno_Foco_Cancelamento, Mostrar_Chanfro:=Tela_Pai.Botoes_Controle_Tela.Mostrar_Chanfro)
 
 
     End Sub
@@ -172,7 +172,7 @@ Partial Public Class UC_Rel_Entradas_Saidas_Geral
                            ' The search starts invisible and appears through Exibir(100), not at
                            ' full opacity as soon as it is opened.
                            _Pesquisa_Prod_Serv.Opacity = 0
-                           _Pesquisa_Prod_Serv.Abrir_Selecao(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Text_Produto, Text_Produto.Text, New Thickness(10, 40, 10, 10), Text_Produto, Tela_Pai:=Tela_Pai.Botoes_Controle_Tela.Mostrar_Chanfro)
+                           _Pesquisa_Prod_Serv.Abrir_Selecao(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Text_Produto, Text_Produto.Text, New Thickness(10, 40, 10, 10), Text_Produto, Mostrar_Chanfro:=Tela_Pai.Botoes_Controle_Tela.Mostrar_Chanfro)
 
                            _Pesquisa_Prod_Serv.Exibir(100)
                            Elemento.Width = _Pesquisa_Prod_Serv.Largura_Minima
