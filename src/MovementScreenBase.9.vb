@@ -286,8 +286,7 @@ Partial Public MustInherit Class MovementScreenBase
                 Container_Em_Si = Tela_Atalho.Tela_Em_Si
             End If
             Dim Movimento_SAT As Tela_Enviar_SAT = Instancia_Tela_Enviar_SAT(Container_Raiz, Container_Em_Si)
-            ' Only the sale's controller issues the CF-e SAT.
-            Movimento_SAT.Controlador = CObj(Controlador_Movimento).Controlador_Movimento_SAT
+            Movimento_SAT.Controlador = Controlador_Movimento.Controlador_Movimento_SAT
             Modulo_Animacoes.Exibir_Tela(Movimento_SAT, Container_Raiz, Container_Em_Si)
         Catch ex As Exception
             Exibir_Dialogo("Atenção", ex.Message, Retorna_Objeto_Foco_Aba_Atual)
@@ -308,7 +307,7 @@ Partial Public MustInherit Class MovementScreenBase
         Try
             Gravar_Log_Apagar()
             Controlador_Movimento.Apagar_Linha()
-            Controlador_Movimento.Movimento_Alterado = False
+            Controlador_Movimento.Nova_Linha()
             Novo(False)
         Catch ex As Exception
             Exibir_Dialogo("Atenção", ex.Message, Retorna_Objeto_Foco_Aba_Atual)
