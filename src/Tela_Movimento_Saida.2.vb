@@ -138,8 +138,8 @@ Partial Public Class Tela_Movimento_Saida
     ''' </summary>
     Protected Overrides Async Sub Confirmou_Recebimento_Pagamento()
         'Sai da tela imdiatamente, o SELL  não valida campos da tela, apenas as colunas de parcelas.
-        If _UC_Movimento_Recebimento_Pagamento.Tela_Em_Si.Visibility = Windows.Visibility.Visible _
-                    AndAlso _UC_Movimento_Recebimento_Pagamento.Controlador.Parcelamento Is Nothing Then
+        If _UC_Recebimento_Pagamento.Tela_Em_Si.Visibility = Windows.Visibility.Visible _
+                    AndAlso _UC_Recebimento_Pagamento.Controlador.Parcelamento Is Nothing Then
 
             If _Teclado_Aberto Then
                 'Verifica se teclado está aberto.
@@ -155,6 +155,24 @@ Partial Public Class Tela_Movimento_Saida
         Await Salvar_Itens_Contas()
 
     End Sub
+
+    ''' <summary>Whether the payment was already confirmed once since the receipt tab opened.</summary>
+    Private _Recebimento_Pagamento_Ja_Confirmado As Boolean
+
+    ''' <summary>Opens the tab of the panel given (the items or the receipt/payment).</summary>
+    Private Sub Chama_Aba(Painel As Object)
+        If Painel Is _UC_Recebimento_Pagamento Then
+            Aumentar_Aba(Abas_Movimento.Recebimento)
+        Else
+            Aumentar_Aba(Abas_Movimento.Prod_Serv)
+        End If
+    End Sub
+
+    ''' <summary>Writes the sale with its items and the accounts of its installments (as the save button).</summary>
+    Private Function Salvar_Itens_Contas() As Task
+        B_Gravar_MouseUp()
+        Return Task.CompletedTask
+    End Function
 
     Protected Overrides Sub Prepara_Aba_Financeiro()
         If _Detalhe_Cliente IsNot Nothing Then
@@ -289,7 +307,7 @@ FIM:
             ' Waits 1.5 seconds before selecting the cash payment form. This runs only when the
             ' front-desk preference asks for automatic advance.
             Await Task.Delay(1500)
-            _UC_Movimento_Recebimento_Pagamento.Forma_Dinheiro()
+            _UC_Recebimento_Pagamento.Forma_Dinheiro()
         End If
     End Function
 

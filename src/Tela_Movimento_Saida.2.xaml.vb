@@ -186,6 +186,25 @@ Partial Public Class Tela_Movimento_Saida
 
     End Sub
 
+    ''' <summary>
+    ''' Transforms the quote or sales order into a sale of the operation given: the copy is written
+    ''' and then the quote or order deleted. True when done; otherwise says why.
+    ''' </summary>
+    Private Async Function Executa_Transforma_Orcamento_Pedido_Saida(Operacao As Operacoes) As Task(Of Boolean)
+        Dim Ordem_Origem = Controlador_Movimento.Linha.Ordem
+        Dim Status = Await Controlador_Movimento.Efetua_Copia_Saida(Operacao, True, False)
+        If Status IsNot Nothing Then
+            Exibir_Dialogo("Atenção", Status.Mensagem, Retorna_Objeto_Foco_Aba_Atual())
+            Return False
+        End If
+        Controlador_Movimento.Gravar_Linha()
+        If Controlador_Movimento.Linha.Ordem = 0 Then Return False
+        Dim Controlador_Origem As New Classe_Movimento_Saida_Tela_Saida(True)
+        If Controlador_Origem.Acha1(CLng(Ordem_Origem)) Then Controlador_Origem.Apagar_Linha()
+        Grava_Log_V2(S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Transformar, "Transformou em " & Operacao.Codigo & " - " & Operacao.Nome, False, False)
+        Return True
+    End Function
+
     Private Sub HandleTransformOrcamento(Operacao As Operacoes)
 
         If Operacao Is Nothing Then Return

@@ -282,6 +282,25 @@ Partial Public Class Tela_Movimento_Saida
     End Sub
 
 #Region "Envio NFCe"
+    ''' <summary>
+    ''' Sends the sale's NFC-e (model 65) through its send screen, or opens the CF-e SAT send (model
+    ''' 59); True when the sale then holds the document of the model.
+    ''' </summary>
+    Private Async Function Enviar_NFe_CFe_Async(Modelo As S9_Classe_Dados.Nota_Fiscal.Modelo_NF_Enum) As Task(Of Boolean)
+        If Modelo = S9_Classe_Dados.Nota_Fiscal.Modelo_NF_Enum.NF_MODELO_65 Then
+            Await MyBase.Enviar_NFCe()
+        Else
+            Chamar_Enviar_SAT()
+        End If
+        Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
+        Return Controlador_Movimento.Controlador_Documentos_Fiscais.Tem_Documento(CInt(Modelo).ToString())
+    End Function
+
+    ''' <summary>Prints the card payment receipt (TEF) given.</summary>
+    Private Function Mostrar_Comprovante_Async(Comprovante As String) As Task
+        Return Imprime_Relatorio_TEF(Comprovante)
+    End Function
+
     Public Async Function Enviar_NFCe() As Task(Of Boolean) Implements S9_Classes.ITEF_Envio_Nota.Enviar_NFCe
         ' Model 65 is the NFC-e.
         Return Await Enviar_NFe_CFe_Async(S9_Classe_Dados.Nota_Fiscal.Modelo_NF_Enum.NF_MODELO_65)

@@ -26,4 +26,15 @@ Public Class Movimento_Ordem_Servico_Importada
         End Set
     End Property
 
+    Private _Ordem_Movimento As Integer
+    ''' <summary>The movement (sale) the service order was imported into.</summary>
+    Public Property Ordem_Movimento As Integer
+        Get
+            Return _Ordem_Movimento
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Movimento, value)
+        End Set
+    End Property
+
 End Class

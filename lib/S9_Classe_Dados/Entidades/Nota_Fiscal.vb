@@ -16,14 +16,11 @@ Public Class Nota_Fiscal
         End Set
     End Property
 
-    Private _Modelo_NF_Enum As String
-    Public Property Modelo_NF_Enum As String
-        Get
-            Return _Modelo_NF_Enum
-        End Get
-        Set(value As String)
-            SetProperty(_Modelo_NF_Enum, value)
-        End Set
-    End Property
+    ''' <summary>The models of fiscal document (their numbers: 55 NF-e, 65 NFC-e, 59 CF-e SAT).</summary>
+    Public Enum Modelo_NF_Enum
+        NF_MODELO_55 = 55
+        CFE_MODELO_59 = 59
+        NF_MODELO_65 = 65
+    End Enum
 
 End Class

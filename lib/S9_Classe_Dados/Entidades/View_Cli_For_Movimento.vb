@@ -76,4 +76,15 @@ Public Class View_Cli_For_Movimento
         End Set
     End Property
 
+    ''' <summary>
+    ''' A customer's register row read as the movement's customer row (the fields both have), as the
+    ''' movement screens hand the customer of one movement to another.
+    ''' </summary>
+    Public Shared Widening Operator CType(Cli_For As Cli_For) As View_Cli_For_Movimento
+        If Cli_For Is Nothing Then Return Nothing
+        Dim Linha As New View_Cli_For_Movimento
+        JaltaRio_Funcoes.Objetos.Transfere_Dados(Cli_For, Linha, Nothing, Nothing, True)
+        Return Linha
+    End Operator
+
 End Class

@@ -172,6 +172,77 @@ Public Class Classe_Movimento_Saida_Tela_Saida
     End Function
 #End Region
 
+#Region "Desefetivar"
+    ''' <summary>
+    ''' Undoes the sale's effect on stock: its products stop counting in the stock and the sale is
+    ''' written marked as reversed. With Confirmar the screen is asked first (Confirmar_Desefetivacao);
+    ''' a sale whose stock is not effected is left as it is.
+    ''' </summary>
+    Public Async Function Desefetivar_Movimento(Confirmar As Boolean) As Task
+        If Linha Is Nothing OrElse Not Linha.Efetivado_Estoque.GetValueOrDefault() Then Return
+        If Confirmar AndAlso Not Confirmar_Desefetivar() Then Return
+        Dim Desefetivado_Antes = Linha.Desefetivado_Estoque
+        Linha.Desefetivado_Estoque = True
+        If Not Await Efetiva_Estoque(True, False) Then Linha.Desefetivado_Estoque = Desefetivado_Antes
+    End Function
+#End Region
+
+#Region "Ordens de serviço importadas"
+    ''' <summary>The service orders imported into the sale and not yet written with it.</summary>
+    Private ReadOnly _OS_Importadas_Pendentes As New List(Of Integer)
+
+    ''' <summary>
+    ''' Imports the items of the service order (its products and services not deleted) into the sale,
+    ''' which takes its customer when it has none; the order is kept as imported into the sale when the
+    ''' sale is written. Returns the items refused, with why.
+    ''' </summary>
+    Public Function Importar_Itens_Ordem_Servico(Controlador_OS As Classe_Saida_Tela_Ordem_Servico) As Dictionary(Of Movimento_Item, Exception)
+        Dim Erros = Importar_Itens(Controlador_OS.Controlador_Itens.Lista_Sem_Excluidos, Controlador_OS.Controlador_Cli_For.Linha)
+        Dim OS = Controlador_OS.Controlador_Movimento_Ordem_Servico.Linha
+        If OS IsNot Nothing AndAlso OS.Ordem <> 0 AndAlso Not _OS_Importadas_Pendentes.Contains(OS.Ordem) Then _OS_Importadas_Pendentes.Add(OS.Ordem)
+        Return Erros
+    End Function
+
+    ''' <summary>Writes the sale; once written, the service orders imported into it are kept as imported.</summary>
+    Public Overrides Sub Gravar_Linha()
+        Dim Erro As Exception = Nothing
+        Dim Concluiu As Gravacao_ConcluidaEventHandler = Sub(ex) Erro = ex
+        AddHandler Gravacao_Concluida, Concluiu
+        Try
+            MyBase.Gravar_Linha()
+        Finally
+            RemoveHandler Gravacao_Concluida, Concluiu
+        End Try
+        If Erro IsNot Nothing OrElse Linha Is Nothing OrElse Linha.Ordem = 0 OrElse _OS_Importadas_Pendentes.Count = 0 Then Exit Sub
+        Using Contexto As New S9DbContext(S9DbContext.Conexao)
+            For Each Ordem_OS In _OS_Importadas_Pendentes
+                Contexto.Set(Of Movimento_Ordem_Servico_Importada)().Add(New Movimento_Ordem_Servico_Importada With {.Ordem_Movimento_Ordem_Servico = Ordem_OS, .Ordem_Movimento = Linha.Ordem})
+            Next
+            Contexto.SaveChanges()
+        End Using
+        _OS_Importadas_Pendentes.Clear()
+    End Sub
+
+    ''' <summary>The numbers of the service orders imported into the sale (written ones and those waiting for the sale to be written).</summary>
+    Public Function Retornar_Numero_OS_Ja_Importada() As Task(Of IEnumerable(Of Integer))
+        Dim Ordem_Movimento = If(Linha Is Nothing, 0, Linha.Ordem)
+        Dim Pendentes = _OS_Importadas_Pendentes.ToList()
+        Using Contexto As New S9DbContext(S9DbContext.Conexao)
+            Dim Ordens = Contexto.Set(Of Movimento_Ordem_Servico_Importada)().Where(Function(I) Ordem_Movimento <> 0 AndAlso I.Ordem_Movimento = Ordem_Movimento).
+                                 Select(Function(I) I.Ordem_Movimento_Ordem_Servico).ToList().Union(Pendentes).ToList()
+            Dim Numeros = Contexto.Set(Of Movimento_Ordem_Servico)().Where(Function(O) Ordens.Contains(O.Ordem)).
+                                  Select(Function(O) New With {O.Ordem, O.Numero}).ToList()
+            Return Task.FromResult(Of IEnumerable(Of Integer))(Numeros.Select(Function(O) Numero_OS(O.Numero, O.Ordem)).OrderBy(Function(N) N).ToList())
+        End Using
+    End Function
+
+    ''' <summary>The number of a service order (its key when the number is not a whole number).</summary>
+    Public Shared Function Numero_OS(Numero As String, Ordem As Integer) As Integer
+        Dim Valor As Integer
+        Return If(Integer.TryParse(If(Numero, "").Trim(), Valor), Valor, Ordem)
+    End Function
+#End Region
+
 #Region "Carga tributária"
     ''' <summary>
     ''' The products of the sale's items ("code - name") that have no tax burden: it is looked up by the
