@@ -119,6 +119,13 @@ Public Class View_Movimento_Resumo_NFe
         End Set
     End Property
 
+    ''' <summary>The customer's name under the name the e-mail panels read (Nome_Cli_For; not a column).</summary>
+    Public ReadOnly Property Cli_For_Nome As String
+        Get
+            Return _Nome_Cli_For
+        End Get
+    End Property
+
     Private _Valor_Total As Decimal
     Public Property Valor_Total As Decimal
         Get
