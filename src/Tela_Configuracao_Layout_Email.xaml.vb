@@ -261,6 +261,11 @@ Public Class Tela_Configuracao_Layout_Email
                                                    End Sub)
     End Sub
 
+    ''' <summary>A host that opened the screen over itself (Exibir_Sem_Tela_Busca) takes it away on going back.</summary>
+    Public Sub Efetuar_Voltar()
+        Modulo_Animacoes.Ocultar_TelaFilha(Me, 300, 0,, Animacoes.Tipo_Animacao.RemoveUsingLayout)
+    End Sub
+
 
     Private Sub Button_Click_1(sender As Object, e As RoutedEventArgs)
         ' A new popup is created only when none exists or the last one was closed, so repeated

@@ -347,6 +347,15 @@ Partial Public Class Tela_Configuracoes_Email
         If Not Abriu_Sem_Tela_Busca Then Tela_Busca.Remove_Tela()
     End Sub
 
+    ''' <summary>
+    ''' A host that opened the screen over itself (Exibir_Sem_Tela_Busca) takes it away on going back, once the back
+    ''' button let it go (it stays enabled when the user chose to keep his changes).
+    ''' </summary>
+    Public Sub Efetuar_Voltar()
+        If Me.IsEnabled Then Exit Sub
+        Ocultar_TelaFilha(Me, 300, 0,, S9_Funcoes.Animacoes.Tipo_Animacao.RemoveUsingLayout)
+    End Sub
+
     Private Sub Botoes_Controle_Tela_Antes_Fechar(ByVal sender As Object, ByVal e As JaltaRioControls.ControleTelaEventArgs) Handles Botoes_Controle_Tela.Antes_Fechar
         With e
             .Cancelar = Not (_DChecker.Confirma_Cancelar_Alteracoes(B_Gravar, "Existem alterações não gravadas. Deseja sair assim mesmo?", False) AndAlso Not Abriu_Sem_Tela_Busca)

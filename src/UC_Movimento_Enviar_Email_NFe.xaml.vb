@@ -197,6 +197,25 @@ Partial Public Class UC_Movimento_Enviar_Email_NFe
 
     End Sub
 
+    ''' <summary>A layout or server written in the screen opened from here becomes the chosen one (a new one) and the focus goes back to its list.</summary>
+    Private Sub _Tela_Layout_Email_Gravar_Layout_Adiciona(Layout As S9_Classe_Dados.Configuracoes_Email_Layout, Tela_Filha As Boolean)
+        Controlador.Ordem_Configuracao_Email_Layout = Layout.Ordem
+        Combo_Config_Layout.Focus()
+    End Sub
+
+    Private Sub _Tela_Layout_Email_Gravar_Layout_Editar(Layout As S9_Classe_Dados.Configuracoes_Email_Layout, Tela_Filha As Boolean)
+        Combo_Config_Layout.Focus()
+    End Sub
+
+    Private Sub _Tela_Config_Servidor_Adiciona_Gravou(Servidor As S9_Classe_Dados.Configuracoes_Email)
+        Controlador.Ordem_Configuracao_Email = Servidor.Ordem
+        Combo_Config_Email.Focus()
+    End Sub
+
+    Private Sub _Tela_Config_Servidor_Gravar_Edita(Servidor As S9_Classe_Dados.Configuracoes_Email)
+        Combo_Config_Email.Focus()
+    End Sub
+
 #End Region
 
 #Region "Load"

@@ -67,13 +67,7 @@ Public Class Classe_Login
 
     ''' <summary>Whether the typed password is the stored one (passwords are stored protected by the machine, as the password screens store them).</summary>
     Public Shared Function Senha_Confere(Guardada As String, Informada As String) As Boolean
-        If String.IsNullOrEmpty(Guardada) Then Return False
-        Try
-            Dim Aberta = ProtectedData.Unprotect(Convert.FromBase64String(Guardada), Nothing, DataProtectionScope.LocalMachine)
-            Return Encoding.UTF8.GetString(Aberta) = Informada
-        Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is CryptographicException
-            Return False
-        End Try
+        Return S9_Funcoes.Seguranca.Classe_Segurancas.Senha_Confere(Guardada, Informada)
     End Function
 
 End Class

@@ -1,3 +1,5 @@
+Imports System.Security.Cryptography
+Imports System.Text
 Imports System.Windows
 Imports System.Windows.Media
 Imports S9_Ambiente
@@ -108,6 +110,26 @@ Namespace Seguranca
                     Function(S) S.Funcionario = Funcionario AndAlso S.Codigo = Item.Codigo AndAlso S.Opcao = Item.Opcao AndAlso (S.Opcao OrElse S.Grupo = Item.Grupo))
                 If Entrada Is Nothing Then Return Nothing
                 Return New Direitos_Seguranca With {.Gravar = Entrada.Gravar, .Alterar = Entrada.Alterar, .Apagar = Entrada.Apagar}
+            End Using
+        End Function
+
+        ''' <summary>Whether the typed password is the stored one (passwords are stored protected by the machine, as the password screens store them).</summary>
+        Public Shared Function Senha_Confere(Guardada As String, Informada As String) As Boolean
+            If String.IsNullOrEmpty(Guardada) Then Return False
+            Try
+                Dim Aberta = ProtectedData.Unprotect(Convert.FromBase64String(Guardada), Nothing, DataProtectionScope.LocalMachine)
+                Return Encoding.UTF8.GetString(Aberta) = Informada
+            Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is CryptographicException
+                Return False
+            End Try
+        End Function
+
+        ''' <summary>Whether the password is the master password: that of an active superuser.</summary>
+        Public Shared Function Senha_Master_Confere(Senha As String) As Boolean
+            If String.IsNullOrEmpty(Senha) Then Return False
+            Using Contexto As S9DbContext = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID, False)
+                Dim Guardadas = Contexto.Set(Of Funcionarios)().Where(Function(F) F.Superusuario AndAlso Not F.Inativo).Select(Function(F) F.Senha).ToList()
+                Return Guardadas.Any(Function(G) Senha_Confere(G, Senha))
             End Using
         End Function
 
