@@ -38,7 +38,7 @@ Public Class Tela_Transferencia_Entre_Filiais_Relatorios
                 Async Sub()
                     ' BeginInvoke queues Abrir_Relatorios back onto this control's UI dispatcher
                     ' thread, not the pool thread Task.Run uses.
-                    Await Task.Run(Sub() Me.Dispatcher.BeginInvoke(Sub() Controlador_Relatorio.Abrir_Relatorios()))
+                    Await Task.Run(Sub() Me.Dispatcher.BeginInvoke(New Action(Sub() Controlador_Relatorio.Abrir_Relatorios())))
                 End Sub, Nothing, True, Nothing)
 
 

@@ -29,6 +29,7 @@ Partial Public Class Tela_Confirguracoes_Importar_XML
     Private Sub UC_Movimento_Encomenda_Configuracoes_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
 
         ' The container must be set before Start.
+        Me.DataContext = Me.Tela_Pai.Controlador_Movimento.Controlador_Importacao_XML.Controlador_Configuracoes
         _DChecker.Container = Me.Tela_Em_Si
         _DChecker.Start()
 
@@ -70,7 +71,7 @@ Partial Public Class Tela_Confirguracoes_Importar_XML
 
         Try
 
-            CType(Me.Tela_Pai.Controlador_Movimento.Controlador_Importacao_XML.Controlador_Configuracoes, Classe_Configuracoes).Salvar_Configuracoes(False)
+            Me.Tela_Pai.Controlador_Movimento.Controlador_Importacao_XML.Controlador_Configuracoes.Salvar_Configuracoes(False)
             ' Restarting the checker makes the saved values the new baseline, so B_Gravar turns
             ' off and leaving no longer asks for confirmation.
             _DChecker.Start()

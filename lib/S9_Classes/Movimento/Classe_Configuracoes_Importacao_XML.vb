@@ -26,4 +26,17 @@ Public Class Classe_Configuracoes_Importacao_XML
         End Set
     End Property
 
+    ''' <summary>The ways the ICMS of the XML may be taken, for the settings screen.</summary>
+    Public ReadOnly Property Lista_Considerar_ICMS As JaltaRio_Funcoes.Lista_Combo
+        Get
+            Return JaltaRio_Funcoes.Ex_Enumeradores.Listar(Of Enumerador.Movimento.Importar_XML_ICMS)(GetType(Enumerador.Movimento.Importar_XML_ICMS))
+        End Get
+    End Property
+
+    ''' <summary>Writes the settings; with Recarregar they are read again from the database.</summary>
+    Public Sub Salvar_Configuracoes(Recarregar As Boolean)
+        Gravar_Lista_Sync()
+        If Recarregar Then Carregar_Campos()
+    End Sub
+
 End Class
