@@ -122,8 +122,8 @@ Public Class UC_Contagem_Teclado
                                                     Classe_ProdServ, Tela_ProdServ)("Produtos - Busca", _
             New String() {"Busca_Simples_ProdServ", "Busca_Media_ProdServ", "Busca_Completa_ProdServ"}, _
             "Estilo_Expander_Busca_Movimento", "Estilo_Borda_Externa_Movimento", "Nome", _
-            New Tela_ProdServ_Busca_Filtro, Filtro_Texto_Adicionais:=New UC_ProdServ_Filtro_Texto_Adicional, _
-            texto_ultimos_acessados:="Últimos Acessados", Tela_Consulta:=New Classe_ProdServ(With_Colecoes:=False, _
+            New Tela_ProdServ_Busca_Filtro, UserControl_Filtro_Simples:=New UC_ProdServ_Filtro_Texto_Adicional, _
+            Ultimos_Acessados_Titulo:="Últimos Acessados", Controlador:=New Classe_ProdServ(With_Colecoes:=False, _
             With_Informacoes_Complementares:=False))
 
         ' All type flags are cleared and only the count line's type is enabled, so the search
@@ -148,8 +148,7 @@ Public Class UC_Contagem_Teclado
             End Select
         End With
 
-        Tela_Selecao.Abrir_Selecao(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Busca_Produto, Busca_Produto.Text, New Thickness(30, 25, 30, 25), Busca_Produto, _
-                                   mostrar_caixa_posicionada_escondida:=False, eh_busca_avancada:=True)
+        Tela_Selecao.Abrir_Selecao(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Busca_Produto, Busca_Produto.Text, New Thickness(30, 25, 30, 25), Busca_Produto)
         ' Cancelling does nothing. A selection is looked up by its code exactly as if it had been
         ' typed.
         AddHandler Tela_Selecao.Terminou_Pesquisa, _

@@ -2,7 +2,9 @@ Imports System.Collections.ObjectModel
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
-''' Row of the table View_Contagem_Estoque_Itens.
+''' An item of a stock count as the count's screens show it: the stored item (Contagem_Estoque_Itens) with the
+''' product's code and name, its grid colour and size or edition, and its lots and series typed (read by
+''' Classe_Contagem_Estoque_Produtos).
 ''' </summary>
 Public Class View_Contagem_Estoque_Itens
     Inherits BindableBase
@@ -37,17 +39,18 @@ Public Class View_Contagem_Estoque_Itens
         End Set
     End Property
 
-    Private _Diferenca As String
-    Public Property Diferenca As String
+    Private _Diferenca As Decimal
+    Public Property Diferenca As Decimal
         Get
             Return _Diferenca
         End Get
-        Set(value As String)
+        Set(value As Decimal)
             SetProperty(_Diferenca, value)
         End Set
     End Property
 
     Private _NContagem_Estoque_Itens_Lotes As ICollection(Of Contagem_Estoque_Itens_Lotes) = New ObservableCollection(Of Contagem_Estoque_Itens_Lotes)
+    <System.ComponentModel.DataAnnotations.Schema.NotMapped>
     Public Property NContagem_Estoque_Itens_Lotes As ICollection(Of Contagem_Estoque_Itens_Lotes)
         Get
             Return _NContagem_Estoque_Itens_Lotes
@@ -58,6 +61,7 @@ Public Class View_Contagem_Estoque_Itens
     End Property
 
     Private _NContagem_Estoque_Itens_Series As ICollection(Of Contagem_Estoque_Itens_Series) = New ObservableCollection(Of Contagem_Estoque_Itens_Series)
+    <System.ComponentModel.DataAnnotations.Schema.NotMapped>
     Public Property NContagem_Estoque_Itens_Series As ICollection(Of Contagem_Estoque_Itens_Series)
         Get
             Return _NContagem_Estoque_Itens_Series
@@ -77,12 +81,12 @@ Public Class View_Contagem_Estoque_Itens
         End Set
     End Property
 
-    Private _Qtde_Digitada As Decimal
-    Public Property Qtde_Digitada As Decimal
+    Private _Qtde_Digitada As Decimal?
+    Public Property Qtde_Digitada As Decimal?
         Get
             Return _Qtde_Digitada
         End Get
-        Set(value As Decimal)
+        Set(value As Decimal?)
             SetProperty(_Qtde_Digitada, value)
         End Set
     End Property
@@ -107,14 +111,12 @@ Public Class View_Contagem_Estoque_Itens
         End Set
     End Property
 
-    Private _Quantidade_Lotes_Lancados As Decimal
-    Public Property Quantidade_Lotes_Lancados As Decimal
+    ''' <summary>The quantity of the lots typed for the item.</summary>
+    <System.ComponentModel.DataAnnotations.Schema.NotMapped>
+    Public ReadOnly Property Quantidade_Lotes_Lancados As Decimal
         Get
-            Return _Quantidade_Lotes_Lancados
+            Return If(NContagem_Estoque_Itens_Lotes Is Nothing, 0D, NContagem_Estoque_Itens_Lotes.Sum(Function(L) L.Quantidade))
         End Get
-        Set(value As Decimal)
-            SetProperty(_Quantidade_Lotes_Lancados, value)
-        End Set
     End Property
 
     Private _Ordem_Contagem_Estoque As Integer
@@ -147,6 +149,66 @@ Public Class View_Contagem_Estoque_Itens
         End Get
         Set(value As String)
             SetProperty(_Nome, value)
+        End Set
+    End Property
+
+    Private _Ordem_Cor As Integer
+    Public Property Ordem_Cor As Integer
+        Get
+            Return _Ordem_Cor
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Cor, value)
+        End Set
+    End Property
+
+    Private _Ordem_Tamanho As Integer
+    Public Property Ordem_Tamanho As Integer
+        Get
+            Return _Ordem_Tamanho
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Tamanho, value)
+        End Set
+    End Property
+
+    Private _Ordem_Edicao As Integer
+    Public Property Ordem_Edicao As Integer
+        Get
+            Return _Ordem_Edicao
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Edicao, value)
+        End Set
+    End Property
+
+    Private _Nome_Cor As String
+    Public Property Nome_Cor As String
+        Get
+            Return _Nome_Cor
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Cor, value)
+        End Set
+    End Property
+
+    Private _Nome_Tamanho As String
+    Public Property Nome_Tamanho As String
+        Get
+            Return _Nome_Tamanho
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Tamanho, value)
+        End Set
+    End Property
+
+    Private _Nome_Edicao As String
+    Public Property Nome_Edicao As String
+        Get
+            Return _Nome_Edicao
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Edicao, value)
         End Set
     End Property
 

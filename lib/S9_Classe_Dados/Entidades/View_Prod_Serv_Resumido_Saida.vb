@@ -26,4 +26,64 @@ Public Class View_Prod_Serv_Resumido_Saida
         End Set
     End Property
 
+    Private _Codigo As String
+    Public Property Codigo As String
+        Get
+            Return _Codigo
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo, value)
+        End Set
+    End Property
+
+    Private _Nome As String
+    Public Property Nome As String
+        Get
+            Return _Nome
+        End Get
+        Set(value As String)
+            SetProperty(_Nome, value)
+        End Set
+    End Property
+
+    Private _Tipo As String
+    Public Property Tipo As String
+        Get
+            Return _Tipo
+        End Get
+        Set(value As String)
+            SetProperty(_Tipo, value)
+        End Set
+    End Property
+
+    Private _Ordem_Cor As Integer
+    Public Property Ordem_Cor As Integer
+        Get
+            Return _Ordem_Cor
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Cor, value)
+        End Set
+    End Property
+
+    Private _Ordem_Tamanho As Integer
+    Public Property Ordem_Tamanho As Integer
+        Get
+            Return _Ordem_Tamanho
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Tamanho, value)
+        End Set
+    End Property
+
+    Private _Ordem_Edicao As Integer
+    Public Property Ordem_Edicao As Integer
+        Get
+            Return _Ordem_Edicao
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Edicao, value)
+        End Set
+    End Property
+
 End Class

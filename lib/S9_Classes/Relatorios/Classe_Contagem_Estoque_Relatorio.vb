@@ -17,14 +17,14 @@ Public Class Classe_Contagem_Estoque_Relatorio
     Public Shared Function Montar_Linhas(Itens As IEnumerable(Of View_Contagem_Estoque_Itens)) As List(Of Linha_Contagem_Estoque_Relatorio)
         Return Itens.OrderBy(Function(I) I.Nome).
             Select(Function(I) New Linha_Contagem_Estoque_Relatorio With {.Codigo = I.Codigo, .Nome = I.Nome, .Qtde_Existente = I.Qtde_Existente,
-                                                                          .Qtde_Digitada = I.Qtde_Digitada, .Diferenca = I.Qtde_Digitada - I.Qtde_Existente}).ToList()
+                                                                          .Qtde_Digitada = I.Qtde_Digitada.GetValueOrDefault(), .Diferenca = I.Qtde_Digitada.GetValueOrDefault() - I.Qtde_Existente}).ToList()
     End Function
 
     ''' <summary>Reads the items of the count and opens its report.</summary>
     Public Sub Pesquisar_Contagem()
         Dim Ordem = Ordem_Contagem
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
-            Linhas = Montar_Linhas(Contexto.Set(Of View_Contagem_Estoque_Itens)().AsNoTracking().Where(Function(I) I.Ordem_Contagem_Estoque = Ordem).ToList())
+            Linhas = Montar_Linhas(Classe_Contagem_Estoque_Produtos.Itens_Da_Contagem(Contexto, Ordem))
         End Using
         Dim Layout As New Modelo_Relatorio("Contagem de Estoque - " & Descricao_Contagem)
         Layout.Coluna("Codigo", "Código").Coluna("Nome", "Produto").Coluna("Qtde_Existente", "Existente", "N3", True).
