@@ -266,6 +266,11 @@ Partial Public Class AccountEntryScreen
 
 #End Region
 
+    ''' <summary>The warning of a failed save was closed: the field it names takes the focus for the correction.</summary>
+    Private Sub Dialogo_Concluido(Dialogo As S9_Funcoes.Dialogo, e As S9_Funcoes.Dialogo_Concluido_EventArgs)
+        If Dialogo.Retorno_Foco IsNot Nothing Then Dialogo.Retorno_Foco.Focus()
+    End Sub
+
 #Region "Sair"
 
     Private Sub B_Voltar_Click()

@@ -116,6 +116,11 @@ Partial Public Class AccountEntryScreen
 
     End Sub
 
+    ''' <summary>A passed-on cheque: shows where it was passed on from (its movement or its account).</summary>
+    Private Sub Chamar_Tela_Dados_Repasse(ByVal Repasse As IFinanceiro_Contas)
+        If Repasse IsNot Nothing Then Verificar_Origem_Repasse(Repasse.Ordem)
+    End Sub
+
     Private Sub Chamar_Tela_Movimento(ByVal Ordem_Movimento As Integer)
         Dim Tela As New Tela_Link_Movimento(Ordem_Movimento, True, False)
         S9_Funcoes.Modulo_Animacoes.Exibir_Tela(Tela, Tela_Raiz, Tela_Em_Si)

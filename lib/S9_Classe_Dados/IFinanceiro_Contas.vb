@@ -17,7 +17,7 @@ Public Interface IFinanceiro_Contas
     Property Ordem_Financeiro_Relacao As Integer
     Property Ordem_Fornecedor_Custodia_Desconto As Integer
     Property Ordem_Lancamento_Bancario As Integer
-    Property Ordem_Renegociado_Agrupado As Integer
+    Property Ordem_Renegociado_Agrupado As Integer?
     Property Pagar_Receber As String
     Property Situacao As String
     Property Tag As String

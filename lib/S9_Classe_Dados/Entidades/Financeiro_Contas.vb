@@ -157,12 +157,12 @@ Public Class Financeiro_Contas
         End Set
     End Property
 
-    Private _Ordem_Renegociado_Agrupado As Integer
-    Public Property Ordem_Renegociado_Agrupado As Integer Implements IFinanceiro_Contas.Ordem_Renegociado_Agrupado
+    Private _Ordem_Renegociado_Agrupado As Integer?
+    Public Property Ordem_Renegociado_Agrupado As Integer? Implements IFinanceiro_Contas.Ordem_Renegociado_Agrupado
         Get
             Return _Ordem_Renegociado_Agrupado
         End Get
-        Set(value As Integer)
+        Set(value As Integer?)
             SetProperty(_Ordem_Renegociado_Agrupado, value)
         End Set
     End Property

@@ -52,7 +52,7 @@ Public Class View_Financeiro_Contas_Bancarias_Lancamentos
     Public Property Ordem_Caixa As Integer Implements IFinanceiro_Contas.Ordem_Caixa
     Public Property Ordem_Financeiro_Relacao As Integer Implements IFinanceiro_Contas.Ordem_Financeiro_Relacao
     Public Property Ordem_Fornecedor_Custodia_Desconto As Integer Implements IFinanceiro_Contas.Ordem_Fornecedor_Custodia_Desconto
-    Public Property Ordem_Renegociado_Agrupado As Integer Implements IFinanceiro_Contas.Ordem_Renegociado_Agrupado
+    Public Property Ordem_Renegociado_Agrupado As Integer? Implements IFinanceiro_Contas.Ordem_Renegociado_Agrupado
     Public Property Pagar_Receber As String Implements IFinanceiro_Contas.Pagar_Receber
     Public Property Situacao As String Implements IFinanceiro_Contas.Situacao
     Public Property Tag As String Implements IFinanceiro_Contas.Tag

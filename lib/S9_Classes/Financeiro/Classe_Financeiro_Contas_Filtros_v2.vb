@@ -243,7 +243,7 @@ Public Class Classe_Financeiro_Contas_Filtros_v2
         If Tipos.Count > 0 Then Consulta = Consulta.Where(Function(C) Tipos.Contains(C.Tipo))
         Dim Situacoes = Situacoes_Marcadas()
         If Situacoes.Count > 0 Then Consulta = Consulta.Where(Function(C) Situacoes.Contains(C.Situacao))
-        If Situacao_Somente_Renegociados Then Consulta = Consulta.Where(Function(C) C.Ordem_Renegociado_Agrupado <> 0)
+        If Situacao_Somente_Renegociados Then Consulta = Consulta.Where(Function(C) If(C.Ordem_Renegociado_Agrupado, 0) <> 0)
         If Protestado Then Consulta = Consulta.Where(Function(C) C.Protestado)
         If Exclui_Cartao_Baixa_Automatica Then Consulta = Consulta.Where(Function(C) Not C.Baixa_Automatica)
         If Somente_Cheque_Pre Then Consulta = Consulta.Where(Function(C) C.Data_Vencimento > C.Data_Emissao)

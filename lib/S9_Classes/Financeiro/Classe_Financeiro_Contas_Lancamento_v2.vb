@@ -226,6 +226,34 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
         End Using
     End Function
 
+    ''' <summary>
+    ''' The movement whose freight made the account Parcela: a freight account is not a child of the movement's
+    ''' financial order (that is Localiza_Movimento) but related to it (Ordem_Financeiro_Relacao). Nothing when none.
+    ''' </summary>
+    Public Function Localiza_Movimento_Frete(Parcela As IFinanceiro_Contas) As Movimento
+        If Parcela Is Nothing OrElse Parcela.Ordem_Financeiro_Relacao = 0 Then Return Nothing
+        Dim Relacao = Parcela.Ordem_Financeiro_Relacao
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Return Contexto.Set(Of Movimento)().AsNoTracking().Where(Function(M) M.Ordem_Financeiro = Relacao).FirstOrDefault()
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Whether the account being edited may be corrected (Corrigir_Dados): only an account already written and
+    ''' not cancelled. Raises Campo_Incorreto with the reason otherwise.
+    ''' </summary>
+    Public Sub Validar_Permissao_Para_Corrigir()
+        If Linha Is Nothing OrElse Linha.Ordem = 0 Then Throw New Campo_Incorreto("Conta", "Só contas já gravadas podem ser corrigidas.")
+        If Linha.Situacao = Codigo(Situacao_Conta.Cancelada) Then Throw New Campo_Incorreto("Situação", "Contas canceladas não podem ser corrigidas.")
+    End Sub
+
+    ''' <summary>The database this entry works on (its connection), for the slips made from it.</summary>
+    Public ReadOnly Property Ambiente_Corrente As String
+        Get
+            Return Conexao
+        End Get
+    End Property
+
     ''' <summary>Takes the account chosen in the list into edition.</summary>
     Public Sub Edita_Item_Lista(Item As IFinanceiro_Contas)
         If Item Is Nothing Then Exit Sub
@@ -351,7 +379,7 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
     ''' </summary>
     Public Function Retorna_Parcela_Filha(Ordem_Conta As Integer) As Integer
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
-            Dim Agrupadora = Contexto.Set(Of Financeiro_Contas)().Where(Function(C) C.Ordem = Ordem_Conta).Select(Function(C) C.Ordem_Renegociado_Agrupado).FirstOrDefault()
+            Dim Agrupadora As Integer = If(Contexto.Set(Of Financeiro_Contas)().Where(Function(C) C.Ordem = Ordem_Conta).Select(Function(C) C.Ordem_Renegociado_Agrupado).FirstOrDefault(), 0)
             Return If(Agrupadora <> 0, Agrupadora, Ordem_Conta)
         End Using
     End Function

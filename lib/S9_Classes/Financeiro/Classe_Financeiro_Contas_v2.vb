@@ -179,7 +179,7 @@ Public Class Classe_Financeiro_Contas_v2
         Dim Conta = Contexto_Lista.Set(Of Financeiro_Contas)().Where(Function(C) C.Ordem = Ordem_Conta).FirstOrDefault()
         Dim Pai As Integer = If(Conta Is Nothing, 0, Conta.Ordem_Pai)
         Dim Relacao As Integer = If(Conta Is Nothing, 0, Conta.Ordem_Financeiro_Relacao)
-        Dim Agrupado As Integer = If(Conta Is Nothing, 0, Conta.Ordem_Renegociado_Agrupado)
+        Dim Agrupado As Integer = If(Conta Is Nothing, 0, If(Conta.Ordem_Renegociado_Agrupado, 0))
         Dim Consulta = Contexto_Lista.Set(Of Financeiro_Contas)().Where(
             Function(C) C.Ordem = Ordem_Conta OrElse C.Ordem_Financeiro_Relacao = Ordem_Conta OrElse C.Ordem_Renegociado_Agrupado = Ordem_Conta OrElse
                         (Pai <> 0 AndAlso C.Ordem_Pai = Pai) OrElse (Relacao <> 0 AndAlso C.Ordem = Relacao) OrElse (Agrupado <> 0 AndAlso C.Ordem = Agrupado))

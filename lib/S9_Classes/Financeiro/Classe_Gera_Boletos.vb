@@ -34,6 +34,7 @@ Public Class Classe_Gera_Boletos
 
     Private ReadOnly _Contas As New List(Of Integer)
     Private ReadOnly _Texto As String = ""
+    Private ReadOnly _Conexao As String
     Private ReadOnly _Callback_Erro As Action(Of List(Of String))
     Private ReadOnly _Callback_Concluido As Action
     Private ReadOnly _Callback_Progresso As Action(Of Integer, Integer, Integer)
@@ -47,6 +48,12 @@ Public Class Classe_Gera_Boletos
             _Contas.Add(CInt(Conta.Ordem))
         Next
         _Texto = If(Texto, "")
+    End Sub
+
+    ''' <summary>A generator reading the accounts of the database Conexao; Carne: the slips are printed as a booklet.</summary>
+    Public Sub New(Conexao As String, Carne As Boolean)
+        _Conexao = Conexao
+        Me.Carne = Carne
     End Sub
 
     ''' <summary>A generator whose problems, end and progress go to the callbacks given.</summary>
@@ -127,7 +134,7 @@ Public Class Classe_Gera_Boletos
         Dim Boleto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Boleto)
         Dim Carne_Codigo = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Carne)
 
-        Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+        Using Contexto = S9DbContext.Conectar(If(_Conexao, Ambiente.Banco_Dados.Conexao_Shop9), Ambiente.Banco_Dados.Caminho_ArqID)
             For Posicao = 1 To Contas.Count
                 Dim Ordem = Contas(Posicao - 1)
                 Try
