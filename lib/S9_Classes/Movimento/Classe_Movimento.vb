@@ -1479,4 +1479,22 @@ Public MustInherit Class Classe_Movimento
     End Function
 #End Region
 
+#Region "Importar itens de outro movimento"
+    ''' <summary>
+    ''' Imports the items another movement's controller holds (a transfer's, a copy's), as Importar_Itens
+    ''' does: the origin's person too when Copiar_Cli_For, its products alone when Somente_Produtos.
+    ''' The movement's own controller as origin checks its items again instead. The refused items,
+    ''' each with why.
+    ''' </summary>
+    Public Function Importar_Itens_Sem_Configuracao(Controlador_Origem As Classe_Movimento, Copiar_Cli_For As Boolean, Somente_Produtos As Boolean) As Dictionary(Of Movimento_Item, Exception)
+        If Controlador_Origem Is Me Then
+            Dim Erros = Controlador_Itens.Validar_Itens()
+            Calcula_Campos_Totalizadores(Nothing)
+            Return Erros
+        End If
+        Dim Itens = If(Somente_Produtos, Controlador_Origem.Controlador_Itens.Lista_Produtos_Sem_Excluidos, Controlador_Origem.Controlador_Itens.Lista_Sem_Excluidos)
+        Return Importar_Itens(Itens, If(Copiar_Cli_For, CObj(Controlador_Origem.Cli_For), Nothing))
+    End Function
+#End Region
+
 End Class
