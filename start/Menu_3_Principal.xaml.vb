@@ -125,6 +125,7 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Última Compra dos Produtos", "Relatorio_Ultima_Compra_Produtos", Function() New Tela_Rel_Ultima_Compra_Produtos)
         Entrada(SubMenu_Relatorios, "Crédito de Clientes", "Relatorio_Credito_Clientes", Function() New Tela_Rel_Credito_Cliente_Empresa(S9_Ambiente.Enumerador.Financeiro.Tela_De_Origem.Relatorio_Credito_Cliente_Faturado))
         Entrada(SubMenu_Relatorios, "Crédito com Fornecedores", "Relatorio_Credito_Fornecedores", Function() New Tela_Rel_Credito_Cliente_Empresa(S9_Ambiente.Enumerador.Financeiro.Tela_De_Origem.Entradas))
+        Entrada(SubMenu_Relatorios, "Lançamentos Bancários e Cheques", "Relatorio_Lancamentos_Bancarios", Function() New Tela_Rel_Lancamentos_Cheques)
         Entrada(SubMenu_Relatorios, "Plano de Contas", "Relatorio_Plano_Contas", Function() New Tela_Rel_Plano_Contas)
         Entrada(SubMenu_Relatorios, "Resumo Geral", "Relatorio_Resumo_Geral", Function() New Tela_Rel_Resumo_Geral)
         Entrada(SubMenu_Relatorios, "Vendas em Várias Filiais", "Relatorio_Vendas_Varias_Filiais", Function() New Tela_Rel_Vendas_Varias_Filiais)
