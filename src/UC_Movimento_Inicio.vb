@@ -870,6 +870,71 @@ Partial Public MustInherit Class UC_Movimento_Inicio(Of Tipo_Linha As Movimento_
     ''' </summary>
     Protected MustOverride Sub Configura_Filtro_Comissionado()
 
+#Region "Inicialização"
+
+    ''' <summary>
+    ''' The start of a movement of the screen given, filled with the starting operation, customer (whose
+    ''' price table, when it has one, wins over the one given), salespeople, commissioned, price table,
+    ''' note model and presence indicator, and the branch's cash registers (the screen's default chosen).
+    ''' </summary>
+    Protected Sub New(ByVal Tela_Pai As MovementScreenBase,
+                      ByVal Ordem_Operacao_Inicial As Integer,
+                      ByVal Ordem_Cliente_Inicial As Long,
+                      ByVal Ordem_Vendedor_Inicial As Integer,
+                      ByVal Ordem_Tabela_Inicial As Integer,
+                      ByVal Ordem_Vendedor2_Inicial As Integer,
+                      ByVal Ordem_Comissionado_Inicial As Integer,
+                      ByVal Cod_Modelo_Nota As String,
+                      ByVal Cod_Indicador_Presencial As String)
+        MyBase.New()
+        Me.InitializeComponent()
+        Me._Tela_Pai = Tela_Pai
+
+        If Ordem_Operacao_Inicial > 0 AndAlso Me.Controlador_Movimento.Controlador_Operacoes.Acha1_Movimento_Ordem(Ordem_Operacao_Inicial) Then
+            Dim Operacao = Me.Controlador_Movimento.Controlador_Operacoes.Linha
+            Me._Ordem_Operacao = Operacao.Ordem
+            Me.Codigo_Operacao = Operacao.Codigo
+            Me.Nome_Operacao = Operacao.Nome
+            Me.Tipo_Operacao = Operacao.Tipo
+        End If
+        If Ordem_Cliente_Inicial > 0 Then Me.Seta_Cliente(Ordem_Cliente_Inicial)
+        If Ordem_Tabela_Inicial > 0 AndAlso Me.Ordem_Tabela_Preco = 0 Then Me.Ordem_Tabela_Preco = Ordem_Tabela_Inicial
+
+        Using Contexto As New S9DbContext(S9DbContext.Conexao)
+            Dim Vendedor = Contexto.Set(Of Funcionarios)().FirstOrDefault(Function(F) F.Ordem = Ordem_Vendedor_Inicial)
+            If Ordem_Vendedor_Inicial > 0 AndAlso Vendedor IsNot Nothing Then
+                Me._Ordem_Vendedor = Vendedor.Ordem
+                Me.Codigo_Vendedor = CStr(Vendedor.Codigo)
+                Me.Nome_Vendedor = Vendedor.Nome
+                Me.Apelido_Vendedor = Vendedor.Apelido
+            End If
+            Dim Vendedor_2 = Contexto.Set(Of Funcionarios)().FirstOrDefault(Function(F) F.Ordem = Ordem_Vendedor2_Inicial)
+            If Ordem_Vendedor2_Inicial > 0 AndAlso Vendedor_2 IsNot Nothing Then
+                Me._Ordem_Vendedor_2 = Vendedor_2.Ordem
+                Me.Codigo_Vendedor_2 = CStr(Vendedor_2.Codigo)
+                Me.Nome_Vendedor_2 = Vendedor_2.Nome
+                Me.Apelido_Vendedor_2 = Vendedor_2.Apelido
+            End If
+            Dim Comissionado = Contexto.Set(Of Cli_For)().FirstOrDefault(Function(C) C.Ordem = Ordem_Comissionado_Inicial)
+            If Ordem_Comissionado_Inicial > 0 AndAlso Comissionado IsNot Nothing Then
+                Me._Ordem_Comissionado = Comissionado.Ordem
+                Me.Codigo_Comissionado = CStr(Comissionado.Codigo)
+                Me.Nome_Comissionado = Comissionado.Nome
+            End If
+        End Using
+
+        ' The presence indicator is set after the model, whose change may give it the model's default.
+        Me.Modelo_Nota = Cod_Modelo_Nota
+        Me.Indicador_Presencial = Cod_Indicador_Presencial
+
+        Dim Ordem_Filial = If(Ambiente.Filial_Atual.Instancia Is Nothing, 0, CInt(Ambiente.Filial_Atual.Instancia.Ordem))
+        Me.Detalhe_Caixa = New Detalhes_Sub_Tabela(Of Caixas)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem", 99999,
+                                                              (Function(C) C.Ordem_Filial = Ordem_Filial), "", Nothing)
+        Me.Detalhe_Caixa.Valor_Salvar = Me.Controlador_Movimento.Ordem_Caixa_Padrao
+    End Sub
+
+#End Region
+
 #Region "Iniciar movimento"
 
     ''' <summary>

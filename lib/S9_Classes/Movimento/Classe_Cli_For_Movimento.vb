@@ -34,6 +34,11 @@ Public Class Classe_Cli_For_Movimento
     ''' <summary>How many overdue receivables the customer has (set from Query_Contas_Atrasadas).</summary>
     Public Property Contas_Atrasadas As Integer
 
+    ''' <summary>Forgets the overdue receivables counted, so they are counted again from Query_Contas_Atrasadas.</summary>
+    Public Sub Limpar_Query_Contas_Atrasadas()
+        Contas_Atrasadas = 0
+    End Sub
+
     ''' <summary>
     ''' The customer's (Linha) receivables still open whose due date, plus Carencia_Atraso days, has
     ''' passed.

@@ -243,6 +243,27 @@ Public Class Classe_Movimento_Saida_Tela_Saida
     End Function
 #End Region
 
+#Region "Arquivo de transferência"
+    ''' <summary>
+    ''' Writes the sale (a transfer to another branch) into the transfer file given, with its items not
+    ''' deleted; the receiving branch's entry reads it (Classe_Movimento_Entrada_Tela_Entrada).
+    ''' </summary>
+    Public Sub Gerar_Arquivo_Transferencia(File_Name As String)
+        Arquivo_Transferencia.De_Movimento(Linha, Controlador_Itens.Lista_Sem_Excluidos).Gravar(File_Name)
+    End Sub
+#End Region
+
+#Region "Balança"
+    ''' <summary>
+    ''' Reads the weight on this computer's scale (Classe_Configuracoes_Balanca) as the quantity of the
+    ''' item being entered; the scale's refusal (unstable, negative, no answer) is thrown with its message.
+    ''' </summary>
+    Public Sub Pesar_Balanca()
+        If Controlador_Itens.Linha Is Nothing Then Exit Sub
+        Controlador_Itens.Linha.Quantidade = New Classe_Configuracoes_Balanca().Testar_Balanca()
+    End Sub
+#End Region
+
 #Region "Carga tributária"
     ''' <summary>
     ''' The products of the sale's items ("code - name") that have no tax burden: it is looked up by the

@@ -467,4 +467,30 @@ Public Class Movimento_Item
     End Function
 #End Region
 
+#Region "Localização"
+    Private _Localizacoes As String = ""
+
+    ''' <summary>Where the item's product is kept in the current branch (its locations' names), read by Carregar_Localizacao_Prod_Serv.</summary>
+    Public ReadOnly Property Localizacoes As String
+        Get
+            Return _Localizacoes
+        End Get
+    End Property
+
+    ''' <summary>Reads the locations of the item's product in the current branch (the product details of the movement show them).</summary>
+    Public Sub Carregar_Localizacao_Prod_Serv()
+        Dim Produto = _Linha_Banco_Dados.Ordem_Prod_Serv.GetValueOrDefault()
+        Dim Filial = If(Ambiente.Filial_Atual.Instancia Is Nothing, 0, CInt(Ambiente.Filial_Atual.Instancia.Ordem))
+        Using Contexto As New S9DbContext(S9DbContext.Conexao)
+            Dim Nomes = (From V In Contexto.Set(Of View_Prod_Serv_Localizacoes)()
+                         Join L In Contexto.Set(Of Localizacoes)() On V.Ordem_Localizacao Equals L.Ordem
+                         Where V.Ordem_Prod_Serv = Produto AndAlso V.Ordem_Filial = Filial
+                         Order By L.Nome
+                         Select L.Nome).ToList()
+            _Localizacoes = String.Join(", ", Nomes)
+        End Using
+        Envia_Propriedade_Alterada("Localizacoes")
+    End Sub
+#End Region
+
 End Class
