@@ -343,4 +343,45 @@ Public Class Classe_Movimento_Saida_Tela_Saida
         End Get
     End Property
 
+#Region "Documentos fiscais da saída"
+    ''' <summary>
+    ''' Checks the consumer sale note (model 02) typed for the sale: its date of issue, series and number are required
+    ''' (Campo_Obrigatorio_Branco "Data Emissão Consumidor", "Série Consumidor", "Nota Consumidor").
+    ''' </summary>
+    Public Sub Validar_Dados_Nota_Consumidor()
+        If Controlador_Documentos_Fiscais.Nota_Consumidor Is Nothing Then Controlador_Documentos_Fiscais.Inicializa_Nota_Consumidor()
+        Dim Nota = Controlador_Documentos_Fiscais.Nota_Consumidor
+        If Nota.Data_Emissao = Date.MinValue Then Throw New Campo_Obrigatorio_Branco("Data Emissão Consumidor")
+        If String.IsNullOrWhiteSpace(Nota.Serie) Then Throw New Campo_Obrigatorio_Branco("Série Consumidor")
+        If String.IsNullOrWhiteSpace(Nota.Numero) Then Throw New Campo_Obrigatorio_Branco("Nota Consumidor")
+    End Sub
+
+    ''' <summary>Writes the consumer sale note tied to the sale, which must be written already.</summary>
+    Public Sub Gravar_Dados_Nota_Consumidor()
+        If Linha Is Nothing OrElse Linha_Nova OrElse Linha.Ordem = 0 Then Throw New InvalidOperationException("Grave a saída antes de gravar a nota ao consumidor.")
+        Controlador_Documentos_Fiscais.Gravar_Nota_Consumidor(Linha.Ordem)
+    End Sub
+
+    ''' <summary>
+    ''' After a note of the sale was issued, writes its model and number in the description of the sale's accounts
+    ''' (those of its financial order), so the accounts show the note they belong to.
+    ''' </summary>
+    Public Function Atualiza_Nota_Financeiro() As Task
+        If Linha Is Nothing OrElse Linha.Ordem = 0 OrElse Linha.Ordem_Financeiro = 0 Then Return Task.CompletedTask
+        Dim Ordem_Movimento = Linha.Ordem, Ordem_Financeiro = Linha.Ordem_Financeiro
+        Return Task.Run(Sub()
+                            Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+                                Dim Nota = Contexto.Set(Of Movimento_Documentos_Fiscais)().Where(Function(D) D.Ordem_Movimento = Ordem_Movimento AndAlso D.Numero <> "").
+                                    OrderByDescending(Function(D) D.Ordem).FirstOrDefault()
+                                If Nota Is Nothing Then Exit Sub
+                                Dim Texto As String = If(String.IsNullOrEmpty(Nota.Descricao_Modelo_Fiscal), "Nota", Nota.Descricao_Modelo_Fiscal) & " nº " & Nota.Numero
+                                For Each Conta In Contexto.Set(Of Financeiro_Contas)().Where(Function(C) C.Ordem_Pai = Ordem_Financeiro).ToList()
+                                    If Not If(Conta.Descricao, "").Contains(Texto) Then Conta.Descricao = (If(Conta.Descricao, "") & " " & Texto).Trim()
+                                Next
+                                Contexto.SaveChanges()
+                            End Using
+                        End Sub)
+    End Function
+#End Region
+
 End Class
