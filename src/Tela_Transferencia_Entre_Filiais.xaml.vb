@@ -718,7 +718,7 @@ Public Class Tela_Transferencia_Entre_Filiais
 
         Catch ex As Campo_Obrigatorio_Branco
             ' When a required field is blank, focus goes to the Destino field.
-            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Definir_Automaticamente, Nothing, _UC_Transferencia_Dados.Destino, Nothing, "", TextAlignment.Center, False, True, False)
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Definir_Automaticamente, Nothing, _UC_Transferencia_Dados.Filial_Para_Busca, Nothing, "", TextAlignment.Center, False, True, False)
 
         Catch ex As Exception
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si,

@@ -111,14 +111,14 @@ Partial Public Class UC_Transferencia_Filiais_Dados
         ' not resized.
         Dim Window_Pai As Window = Arvore_Visual.Localiza_Visual_Parent(Of Window)(Tela_Pai, Nothing)
 
-        Me.Animar_Altura(Me.ActualHeight, _Pesquisa_Cliente.Altura_Minima, Nothing, 100, 0, Sub()
+        Modulo_Animacoes.Animar_Altura(Me, Me.ActualHeight, _Pesquisa_Cliente.Altura_Minima, Nothing, 100, 0, Sub()
                                                                                               Me.Height = _Pesquisa_Cliente.Altura_Minima
                                                                                               If TypeOf Window_Pai Is JaltaRioJanela_Host Then
                                                                                                   Window_Pai.Width = _Pesquisa_Cliente.Largura_Minima
                                                                                               End If
                                                                                           End Sub, False)
 
-        Me.Animar_Largura(Me.ActualWidth, _Pesquisa_Cliente.Largura_Minima, Nothing, 100, 0, Sub()
+        Modulo_Animacoes.Animar_Largura(Me, Me.ActualWidth, _Pesquisa_Cliente.Largura_Minima, Nothing, 100, 0, Sub()
                                                                                               _Pesquisa_Cliente.Opacity = 0
                                                                                               ' The popup is opened from the width animation's
                                                                                               ' completion, after the panel has reached the
@@ -145,11 +145,11 @@ Partial Public Class UC_Transferencia_Filiais_Dados
         ' Cleared first so the next LostFocus resolves the text normally.
         _Buscando_Cli_For = False
 
-        Me.Animar_Altura(Me.ActualHeight, Tela_Pai.Tela_Raiz.MinHeight, Nothing, Animacao_Tempo, 0, Sub()
+        Modulo_Animacoes.Animar_Altura(Me, Me.ActualHeight, Tela_Pai.Tela_Raiz.MinHeight, Nothing, Animacao_Tempo, 0, Sub()
                                                                                                          Me.Height = Tela_Pai.Tela_Raiz.MinHeight
                                                                                                      End Sub, True)
 
-        Me.Animar_Largura(Me.ActualWidth, Tela_Pai.Tela_Raiz.MinWidth, Nothing, Animacao_Tempo, 0, Sub()
+        Modulo_Animacoes.Animar_Largura(Me, Me.ActualWidth, Tela_Pai.Tela_Raiz.MinWidth, Nothing, Animacao_Tempo, 0, Sub()
                                                                                                        Me.Width = Tela_Pai.Tela_Raiz.MinWidth
                                                                                                    End Sub, True)
         ' A cancel and a confirm with no row are handled alike: the client fields become 0, 0 and

@@ -32,4 +32,14 @@ Public Class Hub_Entrada_Nota_Terceiro_Testes
         Assert.Equal(2.5D, Lido.Itens.Single().Quantidade)
     End Sub
 
+    <Fact>
+    Public Sub Linha_Do_Arquivo_Texto_Traz_Codigo_Quantidade_E_Preco_Opcional()
+        Dim Linha = Classe_Movimento_Entrada_Tela_Entrada.Ler_Linha_Texto("A10; 2,5; 10,90")
+        Assert.Equal("A10", Linha.Item1)
+        Assert.Equal(2.5D, Linha.Item2)
+        Assert.Equal(10.9D, Linha.Item3.Value)
+        Assert.False(Classe_Movimento_Entrada_Tela_Entrada.Ler_Linha_Texto("B7" & vbTab & "3").Item3.HasValue)
+        Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Incorreto)(Function() Classe_Movimento_Entrada_Tela_Entrada.Ler_Linha_Texto("B7;x"))
+    End Sub
+
 End Class

@@ -60,6 +60,22 @@ Public Class Classe_Cli_For_Movimento
         Return Acha1(Ordem, False, True)
     End Function
 
+    ''' <summary>
+    ''' Reads the customer or supplier of the key into Linha (only an active one with Somente_Ativos) and, with
+    ''' Pesquisar_Contas_Atrasadas, counts its overdue receivables (Contas_Atrasadas) as Acha1_Movimento_Codigo does.
+    ''' Tela and Verificar_Limite_Credito are the screen's and are kept for the callers.
+    ''' </summary>
+    Public Function Acha1_Movimento_Ordem(Ordem As Integer, Tela As Object, Pesquisar_Contas_Atrasadas As Boolean, Prazo_Dias_Atraso As Integer,
+                                          Verificar_Limite_Credito As Boolean, Somente_Ativos As Boolean) As Boolean
+        Contas_Atrasadas = 0
+        If Not Acha1(Ordem, Somente_Ativos, True) Then Return False
+        If Pesquisar_Contas_Atrasadas Then
+            Carencia_Atraso = Prazo_Dias_Atraso
+            Contas_Atrasadas = Query_Contas_Atrasadas.Count
+        End If
+        Return True
+    End Function
+
     ''' <summary>Reads Linha again from the database (another screen may have changed it); False when it is gone.</summary>
     Public Function Acha1_Recarregar() As Boolean
         If Linha Is Nothing OrElse Linha.Ordem = 0 Then Return False

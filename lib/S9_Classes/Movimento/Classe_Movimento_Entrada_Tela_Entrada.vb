@@ -1,3 +1,4 @@
+Imports S9_Utilitarios_Dados
 Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Classe_Dados
 Imports S9_Ambiente.Enumerador
@@ -253,6 +254,93 @@ Public Class Classe_Movimento_Entrada_Tela_Entrada
             Itens.Add(Item)
         Next
         Return Task.FromResult(Importar_Itens(Itens, Nothing))
+    End Function
+#End Region
+
+#Region "Importações"
+    ''' <summary>
+    ''' Brings in the items (not deleted) of another movement as they are, their prices kept (the settings of this
+    ''' screen are not applied); Validar checks each as one typed, Copiar_Cli_For gives an entry with no supplier the
+    ''' other movement's person. The items of this same movement are already here: only the totals are worked out.
+    ''' Returns the items refused with why.
+    ''' </summary>
+    Public Function Importar_Itens_Sem_Configuracao(Origem As Classe_Movimento, Validar As Boolean, Copiar_Cli_For As Boolean) As Dictionary(Of Movimento_Item, Exception)
+        Dim Erros As New Dictionary(Of Movimento_Item, Exception)
+        If Origem IsNot Me Then
+            If Copiar_Cli_For AndAlso Linha.Ordem_Cli_For = 0 AndAlso Origem.Linha IsNot Nothing AndAlso Origem.Linha.Ordem_Cli_For <> 0 Then Inicia_Cli_For(Origem.Linha.Ordem_Cli_For)
+            For Each Item In Origem.Controlador_Itens.Lista_Sem_Excluidos.ToList()
+                Dim Novo = Copia_Item(Item)
+                Try
+                    If Validar Then Controlador_Itens.Validar_Item(Novo)
+                    Controlador_Itens.Lista_Adiciona_Linha(Novo)
+                Catch ex As Exception
+                    Erros.Add(Item, ex)
+                End Try
+            Next
+            Movimento_Alterado = True
+        End If
+        Calcula_Campos_Totalizadores(Nothing)
+        Return Erros
+    End Function
+
+    ''' <summary>
+    ''' Undoes the purchase order read (Linha) whose goods came in by an entry: it stops counting in the stock and is
+    ''' written so.
+    ''' </summary>
+    Public Sub Desfazer_Pedido_Compra()
+        If Linha Is Nothing OrElse Linha.Ordem = 0 Then Throw New Campo_Incorreto("Pedido", "O pedido de compra não foi encontrado.")
+        If Linha.Efetivado_Estoque.GetValueOrDefault() Then Efetiva_Estoque(True, False).Wait()
+    End Sub
+
+    ''' <summary>
+    ''' Brings in the items of a text file: one item a line, "code;quantity" or "code;quantity;unit price" (a tab may
+    ''' stand for the semicolon). The lines refused are told together at the end (their number and why); the others stay.
+    ''' </summary>
+    Public Sub Importar_Arquivo_Texto(Arquivo As String)
+        Dim Erros As New List(Of String)
+        Dim Numero = 0
+        For Each Texto In IO.File.ReadAllLines(Arquivo)
+            Numero += 1
+            If String.IsNullOrWhiteSpace(Texto) Then Continue For
+            Try
+                Dim Linha_Arquivo = Ler_Linha_Texto(Texto)
+                Dim Produto = Funcoes_Util_Dados.Encontra_Produto(Linha_Arquivo.Item1)
+                If Not Produto.Existe Then Throw New Campo_Incorreto("Produto", "Produto '" & Linha_Arquivo.Item1 & "' não encontrado.")
+                Dim Item = Controlador_Itens.Instanciar_Linha()
+                With Item.Linha_Banco_Dados
+                    .Ordem_Prod_Serv = Produto.Ordem
+                    .Codigo = Produto.Codigo
+                    .Nome = Produto.Nome
+                    .Tipo = Produto.Tipo
+                    .Ordem_Cor = Produto.Ordem_Cor
+                    .Ordem_Tamanho = Produto.Ordem_Tamanho
+                    .Ordem_Edicao = Produto.Ordem_Edicao
+                End With
+                Item.Controlador_Movimento_Item = Controlador_Itens
+                If Linha_Arquivo.Item3.HasValue Then Item.Preco_Unitario = Linha_Arquivo.Item3.Value
+                Item.Quantidade = Linha_Arquivo.Item2
+                Controlador_Itens.Validar_Item(Item)
+                Controlador_Itens.Lista_Adiciona_Linha(Item)
+            Catch ex As Exception
+                Erros.Add("Linha " & Numero & ": " & ex.Message)
+            End Try
+        Next
+        Movimento_Alterado = True
+        Calcula_Campos_Totalizadores(Nothing)
+        If Erros.Count > 0 Then Throw New Campo_Incorreto("Arquivo", String.Join(Environment.NewLine, Erros))
+    End Sub
+
+    ''' <summary>The code, quantity and unit price (when given) of a line of the text file; a bad number is refused.</summary>
+    Public Shared Function Ler_Linha_Texto(Texto As String) As Tuple(Of String, Decimal, Decimal?)
+        Dim Campos = Texto.Split({";"c, ControlChars.Tab}).Select(Function(C) C.Trim()).ToArray()
+        Dim Cultura = Globalization.CultureInfo.GetCultureInfo("pt-BR")
+        Dim Quantidade As Decimal, Preco As Decimal
+        If Campos.Length < 2 OrElse Campos(0) = "" OrElse Not Decimal.TryParse(Campos(1), Globalization.NumberStyles.Number, Cultura, Quantidade) Then
+            Throw New Campo_Incorreto("Quantidade", "A linha deve trazer o código e a quantidade do produto.")
+        End If
+        If Campos.Length < 3 OrElse Campos(2) = "" Then Return Tuple.Create(Campos(0), Quantidade, CType(Nothing, Decimal?))
+        If Not Decimal.TryParse(Campos(2), Globalization.NumberStyles.Number, Cultura, Preco) Then Throw New Campo_Incorreto("Preço Unitário", "O preço unitário '" & Campos(2) & "' não é um número.")
+        Return Tuple.Create(Campos(0), Quantidade, CType(Preco, Decimal?))
     End Function
 #End Region
 
