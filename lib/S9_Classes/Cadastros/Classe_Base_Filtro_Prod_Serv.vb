@@ -50,7 +50,9 @@ Public MustInherit Class Classe_Base_Filtro_Prod_Serv(Of Entidade As {Class, New
         Try
             Dim Ordens = Await Task.Run(Function()
                                             Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
-                                                Return Produtos_Da_Classificacao(Contexto.Set(Of Prod_Serv)(), Filtro, Ignorar).Select(Function(P) P.Ordem).ToList()
+                                                Dim Achadas = Produtos_Da_Classificacao(Contexto.Set(Of Prod_Serv)(), Filtro, Ignorar).Select(Function(P) P.Ordem).ToList()
+                                                Aplicar_Aos_Filtrados(Achadas)
+                                                Return Achadas
                                             End Using
                                         End Function)
             Ordens_Filtradas.AddRange(Ordens)
@@ -58,6 +60,13 @@ Public MustInherit Class Classe_Base_Filtro_Prod_Serv(Of Entidade As {Class, New
             Erro_Filtro = ex.Message
         End Try
         RaiseEvent Filtrou_Prod_Serv(Ordens_Filtradas.Count)
+    End Sub
+
+    ''' <summary>
+    ''' What a controller does to the products found as soon as they are found (on the filtering thread); a controller
+    ''' that asks first (the cost assistant) does it later from Ordens_Filtradas.
+    ''' </summary>
+    Protected Overridable Sub Aplicar_Aos_Filtrados(Ordens As List(Of Integer))
     End Sub
 
     ''' <summary>

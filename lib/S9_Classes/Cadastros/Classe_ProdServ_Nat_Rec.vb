@@ -3,8 +3,8 @@ Imports S9_Classe_Dados
 ''' <summary>
 ''' The codes of the nature of revenue of a product (fiscal data tab of the product register, Prod_Serv_Nat_Rec): one
 ''' row per PIS/COFINS CST without contribution (the rows the product lacks are listed empty to be typed). They are
-''' written with the product (Gravar) and can be copied to the products chosen by classification
-''' (Copiar_Para_Filtrados) or to every product (Copiar_Para).
+''' written with the product (Gravar) and are copied to the products chosen by classification when
+''' they are found (Aplicar_Aos_Filtrados) or to every product (Copiar_Para).
 ''' </summary>
 Public Class Classe_ProdServ_Nat_Rec
     Inherits Classe_Base_Filtro_Prod_Serv(Of Prod_Serv_Nat_Rec)
@@ -49,10 +49,10 @@ Public Class Classe_ProdServ_Nat_Rec
         Gravar_Lista_Sync()
     End Sub
 
-    ''' <summary>Writes the product's codes into each product of Ordens_Filtradas; returns how many products got them.</summary>
-    Public Function Copiar_Para_Filtrados() As Integer
-        Return Copiar_Para(Ordens_Filtradas.ToList())
-    End Function
+    ''' <summary>The selection panel's Gravar writes the product's codes into the products found at once.</summary>
+    Protected Overrides Sub Aplicar_Aos_Filtrados(Ordens As List(Of Integer))
+        If Ordens.Count > 0 Then Copiar_Para(Ordens)
+    End Sub
 
     ''' <summary>
     ''' Writes the codes of the product (the ones typed) into each product of Destinos, replacing their codes of the same
