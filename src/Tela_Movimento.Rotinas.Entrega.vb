@@ -270,7 +270,7 @@ Partial Public MustInherit Class MovementScreenBase
                                                                                                                                 Ordem_Layout,
                                                                                                                                 False, True,
                                                                                                                                 pasta_destino,
-                                                                                                                                True)))
+                                                                                                                                True, Ordem_Movimento:=Controlador_Movimento.Linha.Ordem)))
         Catch ex As S9_Excecao.Excecoes.Validacao.Lista_Esta_Vazia
             ' Raised when there is nothing to print for the movement.
             Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
@@ -418,7 +418,7 @@ Partial Public MustInherit Class MovementScreenBase
                                                                                                                                 Modelo_Impresso,
                                                                                                                                 Tipo_Conta,
                                                                                                                                 Ordem_Layout,
-                                                                                                                                False, True, Carne_Matricial)))
+                                                                                                                                False, True, Carne_Matricial, Ordem_Movimento:=Controlador_Movimento.Linha.Ordem)))
         Catch ex As S9_Excecao.Excecoes.Validacao.Lista_Esta_Vazia
             ' The wait indicator was already shown, so it is hidden before the message appears.
             Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
