@@ -47,4 +47,70 @@ Public Class View_Financeiro_Credito
         End Set
     End Property
 
+    ''' <summary>The day of the entry.</summary>
+    Private _Data As Date?
+    Public Property Data As Date?
+        Get
+            Return _Data
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data, value)
+        End Set
+    End Property
+
+    ''' <summary>What the entry refers to, written on the account it makes.</summary>
+    Private _Descricao As String
+    Public Property Descricao As String
+        Get
+            Return _Descricao
+        End Get
+        Set(value As String)
+            SetProperty(_Descricao, value)
+        End Set
+    End Property
+
+    ''' <summary>What the entry refers to, for the customer's side.</summary>
+    Private _Descricao_Destino As String
+    Public Property Descricao_Destino As String
+        Get
+            Return _Descricao_Destino
+        End Get
+        Set(value As String)
+            SetProperty(_Descricao_Destino, value)
+        End Set
+    End Property
+
+    ''' <summary>Who brought or took the value.</summary>
+    Private _Responsavel As String
+    Public Property Responsavel As String
+        Get
+            Return _Responsavel
+        End Get
+        Set(value As String)
+            SetProperty(_Responsavel, value)
+        End Set
+    End Property
+
+    ''' <summary>The value moved.</summary>
+    Private _Valor As Decimal
+    Public Property Valor As Decimal
+        Get
+            Return _Valor
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Valor, value)
+        End Set
+    End Property
+
+    ''' <summary>Added to the credit (1) or taken from it (0): Credito_Fornecedor_Acao_Valor_Movimentado.</summary>
+    Private _Acao As String
+    Public Property Acao As String
+        Get
+            Return _Acao
+        End Get
+        Set(value As String)
+            SetProperty(_Acao, value)
+        End Set
+    End Property
+
 End Class

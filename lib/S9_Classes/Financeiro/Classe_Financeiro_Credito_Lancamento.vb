@@ -1,0 +1,129 @@
+Imports S9_Ambiente
+Imports S9_Ambiente.Enumerador.Financeiro
+Imports S9_Classe_Dados
+Imports S9_Excecao.Excecoes.Validacao
+Imports S9_Utilitarios_Dados
+
+''' <summary>
+''' The entries of a customer's/supplier's credit with the company (screen DockedScreen and the credit screens of the
+''' sale, order and service order). An entry paid by the customer (Pagamento_Cliente_Para_Empresa) adds to the credit:
+''' it makes an open payable account of the value, which the company owes the customer. An entry given back
+''' (Retirada_Empresa_Para_Cliente) takes from the credit: the oldest open credit accounts of the customer are
+''' settled by the value, never more than the credit open. The credit open is the open part of those accounts.
+''' </summary>
+Public Class Classe_Financeiro_Credito_Lancamento
+    Inherits S9Classe_Dados(Of View_Financeiro_Credito)
+
+    Public ReadOnly Property Detalhe_Filial As New Detalhes_Sub_Tabela(Of Filiais, View_Financeiro_Credito)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+    Public ReadOnly Property Detalhe_Cli_For As New Detalhes_Sub_Tabela(Of Cli_For, View_Financeiro_Credito)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+    Public ReadOnly Property Detalhe_Plano_Contas3 As New Detalhes_Sub_Tabela(Of Plano_Contas3, View_Financeiro_Credito)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+
+    Private _Acao_Valor_Movimentado As Credito_Fornecedor_Acao_Valor_Movimentado = Credito_Fornecedor_Acao_Valor_Movimentado.Pagamento_Cliente_Para_Empresa
+    Public Property Acao_Valor_Movimentado As Credito_Fornecedor_Acao_Valor_Movimentado
+        Get
+            Return _Acao_Valor_Movimentado
+        End Get
+        Set(value As Credito_Fornecedor_Acao_Valor_Movimentado)
+            SetProperty(_Acao_Valor_Movimentado, value)
+        End Set
+    End Property
+
+    Public Sub New()
+        MyBase.New(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+    End Sub
+
+    Public Overrides Sub Nova_Linha()
+        MyBase.Nova_Linha()
+        Linha.Data = Date.Today
+    End Sub
+
+    Private Shared Function Ordem_De(Detalhe As Detalhes_Sub_Tabela) As Integer
+        Return If(Detalhe.Valor_Salvar Is Nothing OrElse Not IsNumeric(Detalhe.Valor_Salvar), 0, CInt(Detalhe.Valor_Salvar))
+    End Function
+
+    ''' <summary>The credit entries of the customer chosen (every customer when none) and of the branch chosen, latest first.</summary>
+    Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
+        Dim Cli_For = Ordem_De(Detalhe_Cli_For)
+        Dim Filial = Ordem_De(Detalhe_Filial)
+        Return Contexto_Pesquisa.Set(Of View_Financeiro_Credito)().
+            Where(Function(V) (Cli_For = 0 OrElse V.Ordem_Cli_For = Cli_For) AndAlso (Filial = 0 OrElse V.Ordem_Filial = Filial)).
+            OrderByDescending(Function(V) V.Data).ThenByDescending(Function(V) V.Ordem)
+    End Function
+
+    ''' <summary>The open credit accounts of the customer Ordem_Cli_For, oldest first.</summary>
+    Public Shared Function Contas_Credito_Abertas(Contas As IQueryable(Of Financeiro_Contas), Entradas As IQueryable(Of View_Financeiro_Credito), Ordem_Cli_For As Integer) As List(Of Financeiro_Contas)
+        Dim Pagar = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Pagar)
+        Dim Aberto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
+        Return (From V In Entradas Join C In Contas On V.Ordem_Financeiro_Contas Equals C.Ordem
+                Where V.Ordem_Cli_For = Ordem_Cli_For AndAlso C.Situacao = Aberto AndAlso C.Pagar_Receber = Pagar
+                Order By C.Data_Emissao, C.Ordem Select C).Distinct().ToList().OrderBy(Function(C) C.Data_Emissao).ThenBy(Function(C) C.Ordem).ToList()
+    End Function
+
+    ''' <summary>
+    ''' Takes Valor from the open credit accounts given, oldest first: each is paid as far as the value goes and
+    ''' settled when paid in full. Raises Campo_Incorreto (Valor) when the credit open is less than the value.
+    ''' Returns the first account touched.
+    ''' </summary>
+    Public Shared Function Retirar_Credito(Abertas As IList(Of Financeiro_Contas), Valor As Decimal, Data As Date) As Financeiro_Contas
+        Dim Saldo = Abertas.Sum(Function(C) C.Valor_Total - C.Valor_Pago)
+        If Valor > Saldo Then Throw New Campo_Incorreto("Valor", "O crédito em aberto (" & Saldo.ToString("N2") & ") é menor que o valor a retirar.")
+        Dim Resta = Valor
+        Dim Primeira As Financeiro_Contas = Nothing
+        For Each Conta In Abertas
+            If Resta <= 0 Then Exit For
+            Dim Parte = Math.Min(Resta, Conta.Valor_Total - Conta.Valor_Pago)
+            If Parte <= 0 Then Continue For
+            Conta.Valor_Pago += Parte
+            Resta -= Parte
+            If Conta.Valor_Pago >= Conta.Valor_Total Then
+                Conta.Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Efetivada)
+                Conta.Data_Pagamento = Data
+            End If
+            If Primeira Is Nothing Then Primeira = Conta
+        Next
+        Return Primeira
+    End Function
+
+    ''' <summary>
+    ''' Writes the entry: its branch, customer and credit account (plan of accounts) are required and its value must
+    ''' be above zero; the account it makes (or the credit accounts it settles) are written with it.
+    ''' </summary>
+    Public Overrides Sub Gravar_Linha()
+        If Linha Is Nothing Then Throw New Campo_Obrigatorio_Branco("Conta")
+        Dim Filial = Ordem_De(Detalhe_Filial)
+        Dim Cli_For = Ordem_De(Detalhe_Cli_For)
+        Dim Plano = Ordem_De(Detalhe_Plano_Contas3)
+        If Filial = 0 Then Throw New Campo_Obrigatorio_Branco("Filial")
+        If Cli_For = 0 Then Throw New Campo_Obrigatorio_Branco("Cli_For")
+        If Plano = 0 Then Throw New Campo_Obrigatorio_Branco("Plano")
+        If Linha.Valor <= 0 Then Throw New Campo_Obrigatorio_Branco("Valor")
+        If Linha.Ordem <> 0 Then Throw New Campo_Incorreto("Conta", "Um lançamento de crédito gravado não pode ser alterado.")
+
+        Dim Data As Date = If(Linha.Data, Date.Today)
+        Linha.Ordem_Filial = Filial
+        Linha.Ordem_Cli_For = Cli_For
+        Linha.Acao = CInt(Acao_Valor_Movimentado).ToString()
+
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            If Acao_Valor_Movimentado = Credito_Fornecedor_Acao_Valor_Movimentado.Pagamento_Cliente_Para_Empresa Then
+                Dim Conta As New Financeiro_Contas With {
+                    .Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Pagar),
+                    .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto),
+                    .Tela_Origem = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_De_Origem.Financeiro_Credito_Cliente),
+                    .Ordem_Filial = Filial, .Ordem_Cli_For = Cli_For, .Ordem_Plano_Contas3 = Plano,
+                    .Data_Emissao = Data, .Data_Vencimento = Data, .Descricao = Linha.Descricao,
+                    .Valor_Base = Linha.Valor, .Valor_Total = Linha.Valor}
+                Contexto.Set(Of Financeiro_Contas)().Add(Conta)
+                Contexto.SaveChanges()
+                Linha.Ordem_Financeiro_Contas = Conta.Ordem
+            Else
+                Dim Abertas = Contas_Credito_Abertas(Contexto.Set(Of Financeiro_Contas)(), Contexto.Set(Of View_Financeiro_Credito)(), Cli_For)
+                Dim Primeira = Retirar_Credito(Abertas, Linha.Valor, Data)
+                Contexto.SaveChanges()
+                Linha.Ordem_Financeiro_Contas = If(Primeira Is Nothing, 0, Primeira.Ordem)
+            End If
+        End Using
+        MyBase.Gravar_Linha()
+    End Sub
+
+End Class
