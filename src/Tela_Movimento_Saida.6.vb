@@ -283,13 +283,13 @@ Partial Public Class Tela_Movimento_Saida
                 Case S9_Ambiente.Enumerador.Financeiro.Instrucao_Bancaria.Registro_CNAB240,
                      S9_Ambiente.Enumerador.Financeiro.Instrucao_Bancaria.Registro_CNAB400,
                      S9_Ambiente.Enumerador.Financeiro.Instrucao_Bancaria.Pagamento_Eletronico_CNAB240
-                    Classe_Arquivo_Mensagem.Popup(Bloco_Mensagens, "Boleto não emitido, verifique as consistências na conta.", 0)
+                    Exibir_Dialogo("Atenção", "Boleto não emitido, verifique as consistências na conta.", Retorna_Objeto_Foco_Aba_Atual())
                     Exit Sub
             End Select
 
             ' # Verifica o Banco
             If Conta.Banco Is Nothing OrElse (Conta.Banco.Layout Is Nothing OrElse Conta.Banco.Layout.Layout Is Nothing) Then
-                Classe_Arquivo_Mensagem.Popup(Bloco_Mensagens, "Boleto não emitido, verifique o cadastro do banco.", 0)
+                Exibir_Dialogo("Atenção", "Boleto não emitido, verifique o cadastro do banco.", Retorna_Objeto_Foco_Aba_Atual())
                 Exit Sub
             End If
 

@@ -79,7 +79,7 @@ Partial Public Class Tela_Movimento_Saida
         If Not String.IsNullOrEmpty(Mensagem) Then
             ' Callback runs either after the dialog closes or at once when there is no message, so
             ' the caller always continues. Callback must not be Nothing.
-            S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", Mensagem, Nothing, Nothing, False, , S9_Funcoes.Tamanhos_Dialogo_Modal.Pequeno, , CallBack:=New S9_Funcoes.Dialogo.CallBack_Opcional(Sub(a, b)
+            S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", Mensagem, Nothing, Nothing, False, , S9_Funcoes.Tamanhos_Dialogo_Modal.Pequeno, , CallBack:=New S9_Funcoes.Dialogo.CallBack_Opcional(Sub()
                                                                                                                                                                                                              Callback.Invoke()
                                                                                                                                                                                                          End Sub))
         Else

@@ -367,6 +367,11 @@ Partial Public Class UC_Movimento_Prod_Serv_Cabecalho_Entrada
         Public ProdServScreen As Tela_ProdServ_Tela_Entrada
         Public OwnerControl As UC_Movimento_Prod_Serv_Cabecalho_Entrada
 
+        ''' <summary>The product screen closes and the focus goes back to the entry's product field.</summary>
+        Public Sub Tela_ProdServ_Fechou_Tela()
+            Modulo_Animacoes.Ocultar_Tela(ProdServScreen, 300, 0, True, Sub() OwnerControl.Busca_ProdServ.Focus(), False, Nothing)
+        End Sub
+
         Public Sub OnProdServSaved(Prod_Serv As Prod_Serv)
             Dim Contexto As New SavedProdServContext()
             Contexto.SavedProdServ = Prod_Serv
@@ -390,6 +395,16 @@ Partial Public Class UC_Movimento_Prod_Serv_Cabecalho_Entrada
                                                    New String() {"Estilo_Botao_Apagar", "Estilo_Botao_Busca"},
                                                    False, "Não", Tamanhos_Dialogo_Modal.Medio, Nothing, Nothing, False, "", True, False)
                 AddHandler Dialogo_Retorno.Dialogo_Concluido, AddressOf Dialogo_Retorno_Concluido
+            End Sub
+
+            ''' <summary>
+            ''' "Sim" goes back to the entry: the product screen closes and the product just saved
+            ''' comes into the product field.
+            ''' </summary>
+            Private Sub Dialogo_Retorno_Concluido(Dialogo As Dialogo, e As Dialogo_Concluido_EventArgs)
+                If Dialogo.Botao_Selecionado <> "Sim" Then Exit Sub
+                Registration.Tela_ProdServ_Fechou_Tela()
+                Registration.OwnerControl.Busca_ProdServ.Text = SavedProdServ.Codigo
             End Sub
         End Class
     End Class

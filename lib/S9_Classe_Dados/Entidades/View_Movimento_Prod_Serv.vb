@@ -902,4 +902,26 @@ Public Class View_Movimento_Prod_Serv
         End Set
     End Property
 
+    Private _Ordem_Classe_Imposto_Entrada As Integer
+    ''' <summary>The product's tax class of entries the item takes (a transfer's entry keeps the one of its exit).</summary>
+    Public Property Ordem_Classe_Imposto_Entrada As Integer
+        Get
+            Return _Ordem_Classe_Imposto_Entrada
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Classe_Imposto_Entrada, value)
+        End Set
+    End Property
+
+    Private _FCI_Perc_Importado As Decimal
+    ''' <summary>The imported share (percentage) of the item's FCI.</summary>
+    Public Property FCI_Perc_Importado As Decimal
+        Get
+            Return _FCI_Perc_Importado
+        End Get
+        Set(value As Decimal)
+            SetProperty(_FCI_Perc_Importado, value)
+        End Set
+    End Property
+
 End Class

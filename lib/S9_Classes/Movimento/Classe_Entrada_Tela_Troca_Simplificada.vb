@@ -5,6 +5,17 @@
 Public Class Classe_Entrada_Tela_Troca_Simplificada
     Inherits Classe_Movimento_Entrada_Tela_Entrada
 
+    Public Sub New()
+        MyBase.New()
+    End Sub
+
+    ''' <summary>A return working on the database of the connection given (the sale's), with a new movement started.</summary>
+    Public Sub New(Conexao As String)
+        MyBase.New()
+        If Not String.IsNullOrEmpty(Conexao) Then Trocar_Conexao_Controladores(Conexao)
+        Nova_Linha()
+    End Sub
+
     ''' <summary>The return was confirmed with the sale (it is not offered again as a pending one).</summary>
     Public Property Confirmado As Boolean
 

@@ -493,4 +493,22 @@ Public Class Movimento_Item
     End Sub
 #End Region
 
+#Region "Configurar classe de imposto"
+    ''' <summary>
+    ''' Gives the item the taxes its product's tax class has for the operation and the state
+    ''' (Verifica_Classe_Imposto, which refuses when there are none): the note's CFOP of products and
+    ''' of services, the ICMS situation and rate and the IPI situation.
+    ''' </summary>
+    Public Sub Configura_Classe_Imposto(Estado As String, Operacao As Operacoes)
+        Dim Classe = Verifica_Classe_Imposto(Estado, Operacao, False)
+        With _Linha_Banco_Dados
+            .Ordem_CFOP_Prod_NF = Classe.Ordem_CFOP_Prod_NF
+            .Ordem_CFOP_Serv_NF = Classe.Ordem_CFOP_Serv_NF
+            .ICMS_CST_CSOSN = Classe.ICMS_CST_CSOSN
+            .ICMS_Normal_Percentual = Classe.ICMS_Percentual_Norm
+            .IPI_CST = Classe.IPI_CST
+        End With
+    End Sub
+#End Region
+
 End Class
