@@ -140,7 +140,7 @@ Public Class Tela_Rel_Tipo_Recebimento_Vendedor
         ' A new search panel is built on every click. Assigning to this WithEvents field moves the
         ' Terminou_Pesquisa handler to the new instance, so only the latest panel reports back.
         _Pesquisa_Vendedores = New Tela_Busca_Simples(Of S9DbContext, Funcionarios, Funcionarios, Classe_Funcionarios, Tela_Funcionarios)("Vendedores 1 - Busca", New String() {"Busca_Simples_Funcionarios", "Busca_Media_Funcionarios", "Busca_Completa_Funcionarios"}, "Estilo_Expander_Busca_Movimento", "Estilo_Borda_Externa_Movimento", "Nome", New Tela_Funcionarios_Busca_Filtro, , , , , , , "Últimos Acessados", , , , ,
-                                                                                             Detalhes:=New S9_Classes.Classe_Funcionarios(Id_Gerente:=False))
+                                                                                             Controlador:=New S9_Classes.Classe_Funcionarios(Id_Gerente:=False))
 
 
         ' Photos are searched only while the full template is shown.
@@ -195,7 +195,7 @@ Public Class Tela_Rel_Tipo_Recebimento_Vendedor
     End Sub
     Private Sub Busca_Vendedor2_Clicou_Lupa(ByVal sender As System.Object, ByVal e As JaltaRioControls.Clicou_LupaEventArgs) Handles Busca_Vendedor2.Clicou_Lupa
         _Pesquisa_Vendedores2 = New Tela_Busca_Simples(Of S9DbContext, Funcionarios, Funcionarios, Classe_Funcionarios, Tela_Funcionarios)("Vendedores 2 - Busca", New String() {"Busca_Simples_Funcionarios", "Busca_Media_Funcionarios", "Busca_Completa_Funcionarios"}, "Estilo_Expander_Busca_Movimento", "Estilo_Borda_Externa_Movimento", "Nome", New Tela_Funcionarios_Busca_Filtro, , , , , , , "Últimos Acessados", , , , ,
-                                                                                             Detalhes:=New S9_Classes.Classe_Funcionarios(Id_Gerente:=False))
+                                                                                             Controlador:=New S9_Classes.Classe_Funcionarios(Id_Gerente:=False))
 
 
         ' The handler is attached to each new panel, and it reads the field that holds the newest
@@ -245,7 +245,7 @@ Public Class Tela_Rel_Tipo_Recebimento_Vendedor
     End Sub
     Private Sub Busca_Comissionado_Clicou_Lupa(ByVal sender As System.Object, ByVal e As JaltaRioControls.Clicou_LupaEventArgs) Handles Busca_Comissionado.Clicou_Lupa
         _Pesquisa_Cliente = New Tela_Busca_Simples(Of S9DbContext, Cli_For, Cli_For_Movimento, Classe_Cli_For, Tela_Cli_For)("Comissionados - Busca", New String() {"Busca_Simples_CliFor", "Busca_Media_CliFor", "Busca_Completa_CliFor"}, "Estilo_Expander_Busca_Movimento", "Estilo_Borda_Externa_Movimento", "Nome", New CustomerSupplierSearchFilterView, , , , , , , "Últimos Acessados", , , , ,
-                                                                                        Detalhes:=New S9_Classes.Classe_Cli_For(False))
+                                                                                        Controlador:=New S9_Classes.Classe_Cli_For(False))
 
         AddHandler _Pesquisa_Cliente.Alterou_Template, Sub(send, Nome_Template) _Pesquisa_Cliente.Controlador.Pesquisar_Fotos = (Nome_Template = "Busca_Completa_CliFor")
         ' Pesquisar_Fotos is also set from Layout_Inicial, so the first display matches the

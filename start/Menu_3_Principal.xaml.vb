@@ -141,6 +141,7 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Cheques e Parcelas Descontados", "Relatorio_Cheques_Descontados", Function() New Tela_Rel_Faturas_Cheques_Descontados)
         Entrada(SubMenu_Relatorios, "Cheques Custodiados", "Relatorio_Cheques_Custodiados", Function() New Tela_Rel_Faturas_Cheques_Descontados(True))
         Entrada(SubMenu_Relatorios, "Vendas por Tipo de Recebimento", "Relatorio_Vendas_Tipo_Recebimento", Function() New Tela_Rel_Vendas_Tipo_Recebimento)
+        Entrada(SubMenu_Relatorios, "Vendas por Tipo de Recebimento por Vendedor", "Relatorio_Tipo_Recebimento_Vendedor", Function() New Tela_Rel_Tipo_Recebimento_Vendedor)
         Entrada(SubMenu_Relatorios, "CF-e Emitidos (SAT)", "Relatorio_SAT_CFe_Emitidos", Function() New Tela_Relatorio_SAT_CFe_Emitidos)
         Entrada(SubMenu_Relatorios, "Comparativo de Vendas entre Filiais", "Relatorio_Comparativo_Vendas", Function() New Tela_Rel_Comparativo_Vendas)
         Entrada(SubMenu_Relatorios, "Demonstrativo de Resultados", "Relatorio_Demonstrativo_Resultado", Function() New Tela_Rel_Demonstrativo_Resultado)
