@@ -228,22 +228,8 @@ Public Class UC_Movimento_Enviar_Email_SAT
             '' Edita o layout de impressão
             LayoutDialog.Editar_Layout(Enumerador.Tipo_Tela_Email.SAT, 0)
 
-            ' Voltar on the layout dialog opens a preview of the edited text.
-            AddHandler LayoutDialog.B_Voltar.Click, Sub()
-
-                                                        Dim _Visualizar_Email As New UC_Movimento_Visualiza_Email_Criado(LayoutDialog.TXTextControl_Overlay.TextControl,
-                                                                                                                         _Container_Raiz,
-                                                                                                                         Tela_Em_Si,
-                                                                                                                        1)
-
-                                                        ' Pode editar o layout do e-mail
-                                                        _Visualizar_Email.TXTextControl_Overlay.TextControl.EditMode = If(_Permissoes_Email.PERMITE_ALTERAR_EMAIL, TXTextControl.EditMode.ReadAndSelect, TXTextControl.EditMode.[ReadOnly])
-                                                        ' Edit mode and the preview's buttons follow the
-                                                        ' same permission, so a read-only preview never
-                                                        ' shows editing buttons.
-                                                        _Visualizar_Email.TXTextControl_Overlay.TextControl_Buttons.Visibility = If(_Permissoes_Email.PERMITE_ALTERAR_EMAIL, Windows.Visibility.Visible, Windows.Visibility.Collapsed)
-
-                                                    End Sub
+            ' Voltar on the layout dialog goes back to this panel, as on the NF-e panel.
+            AddHandler LayoutDialog.B_Voltar.Click, Sub() LayoutDialog.Efetuar_Voltar()
 
             ' Seta o evento associado ao click do botão gravar da tela
             AddHandler LayoutDialog.Gravar_Layout, AddressOf Tela_Edicao_Layout_Gravou_Layout
@@ -256,19 +242,8 @@ Public Class UC_Movimento_Enviar_Email_SAT
             ' Edita o layout de impressão
             LayoutDialog.Editar_Layout(Enumerador.Tipo_Tela_Email.SAT, Controlador.Ordem_Configuracao_Email_Layout)
 
-            ' Same preview as for a new layout, here for an existing one.
-            AddHandler LayoutDialog.B_Voltar.Click, Sub()
-
-                                                        Dim _Visualizar_Email As New UC_Movimento_Visualiza_Email_Criado(LayoutDialog.TXTextControl_Overlay.TextControl,
-                                                                                                                         _Container_Raiz,
-                                                                                                                         Tela_Em_Si,
-                                                                                                                        1)
-
-                                                        ' Pode editar o layout do e-mail
-                                                        _Visualizar_Email.TXTextControl_Overlay.TextControl.EditMode = If(_Permissoes_Email.PERMITE_ALTERAR_EMAIL, TXTextControl.EditMode.ReadAndSelect, TXTextControl.EditMode.[ReadOnly])
-                                                        _Visualizar_Email.TXTextControl_Overlay.TextControl_Buttons.Visibility = If(_Permissoes_Email.PERMITE_ALTERAR_EMAIL, Windows.Visibility.Visible, Windows.Visibility.Collapsed)
-
-                                                    End Sub
+            ' The same for an existing layout.
+            AddHandler LayoutDialog.B_Voltar.Click, Sub() LayoutDialog.Efetuar_Voltar()
 
             ' Seta o evento associado ao click do botão gravar da tela
             AddHandler LayoutDialog.Gravar_Layout, AddressOf Tela_Edicao_Layout_Gravou_Layout
