@@ -97,7 +97,7 @@ Public Class Tela_Configuracao_Layout_Email
         ' through Ler_Container.
         _DChecker.Container = Grid_Conteudo
     End Sub
-    Public Sub Editar_Layout(Tipo As Enumerador.Tipo_Tela_Email, Ordem_Layout As Integer)
+    Public Sub Editar_Layout(Tipo As Enumerador.Tipo_Tela_Email, Optional Ordem_Layout As Integer = 0)
         Editar(Tipo)
         Controlador.Setar_Linha(Ordem_Layout)
         Setar_Foco(Ordem_Layout)

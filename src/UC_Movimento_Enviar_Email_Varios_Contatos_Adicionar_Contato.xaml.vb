@@ -4,7 +4,7 @@ Imports System.Windows.Threading
 Imports System.Windows.Media.Animation
 Imports System.Windows.TextAlignment
 Imports S9_Ambiente.Ambiente
-Imports S9_Classe_Dados.Classe_Dados
+Imports S9_Classe_Dados
 Imports S9_Funcoes.Animacoes
 Imports S9_Funcoes.Dialogo
 Imports JaltaRio_Funcoes.Ex_Enumeradores
@@ -101,7 +101,7 @@ Public Class UC_Movimento_Enviar_Email_Varios_Contatos_Adicionar_Contato
 
             Exibir(Me._Container_Raiz, Me.Tela_Em_Si, "Atenção", _
                    "Selecione pelo menos um contato para adicionar.", , , _
-                   False, , Tamanhos_Dialogo_Modal.Media, , Me.B_Confirmar)
+                   False, , S9_Funcoes.Tamanhos_Dialogo_Modal.Media, , Me.B_Confirmar)
 
             Exit Sub
 
