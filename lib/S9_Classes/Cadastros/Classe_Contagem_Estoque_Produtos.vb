@@ -212,7 +212,11 @@ Public Class Classe_Contagem_Estoque_Produtos
             End If
             Item.Qtde_Digitada = Item.Qtde_Digitada.GetValueOrDefault() + Quantidade
             Gravar_Contagem_Estoque_Item(Item)
-            Na_Tela(Despachante, Sub() Lista_Produtos_Lidos.Insert(0, New Linha_Leitura_Contagem With {.Codigo = Item.Codigo, .Nome = Item.Nome, .Quantidade = Quantidade, .Mensagem = ""}))
+            Dim Lida As New Linha_Leitura_Contagem With {.Codigo = Item.Codigo, .Nome = Item.Nome, .Quantidade = Quantidade, .Mensagem = "",
+                                                        .Descricao_Dinamica = If(Item.Ordem_Edicao <> 0, Item.Nome_Edicao, If(Item.Ordem_Cor <> 0 OrElse Item.Ordem_Tamanho <> 0, Item.Nome_Cor & " / " & Item.Nome_Tamanho, "")),
+                                                        .Qtde_Fracionada_Casas_Decimais = Item.Qtde_Fracionada_Casas_Decimais, .Lote = Lote, .Data_Fabricacao = Data_Fabricacao,
+                                                        .Data_Validade = Data_Validade, .Serie = Serie}
+            Na_Tela(Despachante, Sub() Lista_Produtos_Lidos.Insert(0, Lida))
         Catch ex As Exception
             If Not Parar_Erro Then Na_Tela(Despachante, Sub() Lista_Produtos_Erros.Insert(0, New Linha_Leitura_Contagem With {.Codigo = Lido.Codigo, .Nome = Lido.Nome, .Quantidade = Qtde, .Mensagem = ex.Message}))
             Throw

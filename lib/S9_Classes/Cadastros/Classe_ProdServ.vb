@@ -601,8 +601,10 @@ Public Class Classe_ProdServ
             Controlador_Estoque.Pesquisar()
         ElseIf Nome.Contains("Calculo_Preco") Then
             Controlador_Custo.Carregar()
+            Envia_Propriedade_Alterada("Controlador_Custo")
         ElseIf Nome.Contains("Fiscais") Then
             Controlador_Nat_Rec.Pesquisar()
+            Envia_Propriedade_Alterada("Controlador_Nat_Rec")
         Else
             Envia_Propriedade_Detalhes(True)
         End If
