@@ -168,7 +168,7 @@ Partial Public Class AccountEntryScreen
             Tela_Link_Caixa.Margin = New Thickness(10, 40, 10, 20)
 
         ElseIf JaltaRio_Funcoes.Ex_Enumeradores.Ler_Item(Of S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago, String)(Linha_Selecionada.Tipo_Recebido_Pago) = S9_Ambiente.Enumerador.Financeiro.Tipos_De_Recebido_Pago.Lancamento_de_Produto_ou_Servico Then
-            Dim Tela_Link_Produto_Servico As New Tela_Link_Varias_Contas(Linha_Selecionada.Ordem, Tela_Raiz)
+            Dim Tela_Link_Produto_Servico As New Tela_Link_Varias_Contas(Linha_Selecionada.Ordem, Tela_Raiz, False)
 
             Exibir_Tela(Tela_Link_Produto_Servico, Tela_Raiz, Tela_Em_Si, True, 200)
 
@@ -182,7 +182,7 @@ Partial Public Class AccountEntryScreen
                 Dim Tela_Link_Parcela_Conta As New Tela_Link_Financeiro_Contas(Linha_Selecionada.Ordem, True)
                 Exibir_Tela(Tela_Link_Parcela_Conta, Tela_Raiz, Tela_Em_Si, True, 200)
             Else
-                Dim Tela_Link_Rateio As New Tela_Link_Varias_Contas(Linha_Selecionada.Ordem, Tela_Raiz)
+                Dim Tela_Link_Rateio As New Tela_Link_Varias_Contas(Linha_Selecionada.Ordem, Tela_Raiz, False)
                 Exibir_Tela(Tela_Link_Rateio, Tela_Raiz, Tela_Em_Si, True, 200)
             End If
 
@@ -198,7 +198,7 @@ Partial Public Class AccountEntryScreen
             ' Only accounts that belong to a renegotiated group open a screen here. Other rows of
             ' this type do nothing.
             If Not Linha_Selecionada.Ordem_Renegociado_Agrupado Is Nothing Then
-                Dim Tela_Link_Outros As New Tela_Link_Varias_Contas(Linha_Selecionada.Ordem, Tela_Raiz)
+                Dim Tela_Link_Outros As New Tela_Link_Varias_Contas(Linha_Selecionada.Ordem, Tela_Raiz, False)
                 Exibir_Tela(Tela_Link_Outros, Tela_Raiz, Tela_Em_Si, True, 200)
             End If
 

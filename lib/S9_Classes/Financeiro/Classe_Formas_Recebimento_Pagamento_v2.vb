@@ -686,4 +686,28 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     End Function
 #End Region
 
+#Region "Verificações do movimento"
+
+    ''' <summary>
+    ''' Before a movement is written with its settlement: every card slip must name its card (administrator) and
+    ''' carry a value above zero. Raises Campo_Obrigatorio_Branco (Cartão) or Campo_Incorreto (Valor) otherwise.
+    ''' </summary>
+    Public Sub Verificar_Forma_Pagamento_Cartao()
+        For Each Forma In Controlador_Cartoes.Lista_Formas_Contas
+            If Forma.Ordem_Administradora_Cartao = 0 Then Throw New Campo_Obrigatorio_Branco("Cartão")
+            If Forma.Valor <= 0 Then Throw New Campo_Incorreto("Valor", "Há uma parcela de cartão sem valor.")
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The check of the settlement against the web finance service of the web edition. This edition keeps its
+    ''' finance in its own database and has no such service set, so there is nothing to agree with: True, and the
+    ''' balloon (Balao) gets no message.
+    ''' </summary>
+    Public Function Valida_Financeiro_Freesoft_Web(Balao As Object) As Boolean
+        Return True
+    End Function
+
+#End Region
+
 End Class
