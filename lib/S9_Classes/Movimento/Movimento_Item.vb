@@ -511,4 +511,16 @@ Public Class Movimento_Item
     End Sub
 #End Region
 
+#Region "FCI"
+    Private _Controlador_Prod_Serv_FCI As Classe_Prod_Serv_FCI
+
+    ''' <summary>The FCI numbers of the item's product.</summary>
+    Public ReadOnly Property Controlador_Prod_Serv_FCI As Classe_Prod_Serv_FCI
+        Get
+            If _Controlador_Prod_Serv_FCI Is Nothing Then _Controlador_Prod_Serv_FCI = New Classe_Prod_Serv_FCI
+            Return _Controlador_Prod_Serv_FCI
+        End Get
+    End Property
+#End Region
+
 End Class
