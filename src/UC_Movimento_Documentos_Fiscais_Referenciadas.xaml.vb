@@ -132,7 +132,7 @@ Partial Public Class UC_Movimento_Documentos_Fiscais_Referenciadas
 
     Private Sub B_Remover_Todos_Click(sender As Object, e As RoutedEventArgs) Handles Button_Remover_Todos.Click
 
-        Dim doc As Documento_Fiscal
+        Dim doc As Movimento_Documentos_Fiscais
 
         ' If the document under "55" already has a non-blank Protocolo_Autorizacao, removal is
         ' refused before any confirmation is asked.
@@ -190,7 +190,7 @@ Partial Public Class UC_Movimento_Documentos_Fiscais_Referenciadas
             Exit Sub
         End If
 
-        Dim doc As Documento_Fiscal
+        Dim doc As Movimento_Documentos_Fiscais
 
         If Me.Controlador.Controlador_Documentos_Fiscais.Tem_Documento("55") Then
             doc = Controlador.Controlador_Documentos_Fiscais.Resumo_Documento("55")
@@ -292,9 +292,9 @@ Partial Public Class UC_Movimento_Documentos_Fiscais_Referenciadas
         ' Cria a tela de seção
         _Pesquisa_Saidas = New Tela_Busca_Simples(Of S9DbContext, Movimento, View_Movimento_Pesquisa, Classe_Movimento_Saida_Tela_Saida, Tela_Movimento_Saida)("Saídas - Busca",
                                                                                                   New String() {"Busca_Simples_Movimento", "Busca_Completa_Movimento"}, "Estilo_Expander_Busca_Movimento", "Estilo_Borda_Externa_Movimento", "Nome",
-                                                                                                  filtros_structure:=New UC_Movimento_Busca_Filtro_Basico_Saida,
-                                                                                                  Filtros_Cabecalho_Structure:=New UC_Movimento_Busca_Filtro_Cabecalho_Saida,
-                                                                                                  Codigo_Tela_Dados:="Movimento_Saida")
+                                                                                                  UserControl_Filtro:=New UC_Movimento_Busca_Filtro_Basico_Saida,
+                                                                                                  UserControl_Expander_Cabecalho:=New UC_Movimento_Busca_Filtro_Cabecalho_Saida,
+                                                                                                  Nome_Tela:="Movimento_Saida")
 
         ' Only movements with NF-e, NFC-e or fiscal coupon documents are offered for referencing.
         _Pesquisa_Saidas.Controlador.Controlador_Filtros.Somente_NFe_NFCe_Cupom_Fiscal = True
@@ -331,9 +331,9 @@ Partial Public Class UC_Movimento_Documentos_Fiscais_Referenciadas
 
         _Pesquisa_Entradas = New Tela_Busca_Simples(Of S9DbContext, Movimento, View_Movimento_Pesquisa, Classe_Movimento_Entrada_Tela_Entrada, Tela_Movimento_Entrada)("Entradas - Busca",
                                                                                                       New String() {"Busca_Simples_Movimento", "Busca_Completa_Movimento"}, "Estilo_Expander_Busca_Movimento", "Estilo_Borda_Externa_Movimento", "Nome",
-                                                                                                      filtros_structure:=New UC_Movimento_Busca_Filtro_Basico_Entrada,
-                                                                                                      Filtros_Cabecalho_Structure:=New UC_Movimento_Busca_Filtro_Cabecalho_Entrada,
-                                                                                                      Codigo_Tela_Dados:="Movimento_Entrada")
+                                                                                                      UserControl_Filtro:=New UC_Movimento_Busca_Filtro_Basico_Entrada,
+                                                                                                      UserControl_Expander_Cabecalho:=New UC_Movimento_Busca_Filtro_Cabecalho_Entrada,
+                                                                                                      Nome_Tela:="Movimento_Entrada")
 
         _Pesquisa_Entradas.Controlador.Controlador_Filtros.Somente_NFe_NFCe_Cupom_Fiscal = True
 

@@ -886,7 +886,7 @@ Public Class UC_Movimento_Importar_XML
                                                                            ' The search row is copied into a fresh Prod_Serv,
                                                                            ' so the chosen product carries no reference to the
                                                                            ' search screen's data.
-                                                                           Objetos.Transfere_Dados(Of Pesquisa_Avancada_Prod_Serv, Prod_Serv)(Entidade_Selecionada.Linha_Banco_Dados, Prod_Serv_Selecionado, Nothing, Nothing, False)
+                                                                           Objetos.Transfere_Dados(Of Prod_Serv, Prod_Serv)(Entidade_Selecionada.Linha_Banco_Dados, Prod_Serv_Selecionado, Nothing, Nothing, False)
                                                                            Rotina_Verifica_Produto(_Controlador, Prod_Serv_Selecionado)
                                                                        End Sub
 
