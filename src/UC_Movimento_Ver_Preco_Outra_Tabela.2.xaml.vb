@@ -8,7 +8,6 @@ Imports JaltaRioControls
 
 Partial Public Class UC_Movimento_Ver_Preco_Outra_Tabela
     Inherits UserControl
-    Implements INotifyPropertyChanged
 
     ''' <summary>
     ''' Async Sub, so callers cannot await the table lookup.
