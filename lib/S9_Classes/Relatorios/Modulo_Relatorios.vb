@@ -1,0 +1,101 @@
+Imports System.Reflection
+Imports S9_Ambiente
+Imports S9_Classe_Dados
+Imports S9_Excecao.Excecoes.Validacao
+
+''' <summary>
+''' Printing of a movement with a configurable print layout (Layout_Impressao_Campos): the layout's texts and database
+''' fields set out by line and column, its repeating line once per item of the movement; for a booklet
+''' (Tipo_Movimento_Financeiro) one copy per account of the movement of the kind asked. Images, borders and boxes have
+''' no place in the text the printer gets and are left out.
+''' </summary>
+Public Module Modulo_Relatorios
+
+    ''' <summary>
+    ''' Prints the movement Ordem_Movimento (Tipos_Relatorio.Movimento) or its accounts of the kind Tipo_Relatorio
+    ''' (Tipo_Movimento_Financeiro, all kinds when empty) with the layout Ordem_Layout. The printer is the name given
+    ''' as Impressora or as Destino (the other being the booklet's matrix flag or -1); Visualizar shows a preview
+    ''' first. Lista_Esta_Vazia when there is nothing to print.
+    ''' </summary>
+    Public Sub Imprimir_Relatorio_Paginado_v2(Tipo As Tipos_Relatorio, Impressora As Object, Tipo_Relatorio As String, Ordem_Layout As Integer,
+                                              Visualizar As Boolean, Paginado As Boolean, Optional Destino As Object = Nothing,
+                                              Optional Usar_Destino As Boolean = False, Optional Ordem_Movimento As Integer = 0)
+        If Ordem_Movimento = 0 Then Throw New Lista_Esta_Vazia("Movimento", "Não há movimento para imprimir.")
+        Dim Nome_Impressora = If(TypeOf Destino Is String AndAlso CStr(Destino) <> "", CStr(Destino), If(TypeOf Impressora Is String, CStr(Impressora), Nothing))
+        Dim Linhas As New List(Of String)
+        Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+            Dim Campos = Contexto.Set(Of Layout_Impressao_Campos)().AsNoTracking().Where(Function(C) C.Ordem_Layout_Impressao = Ordem_Layout).ToList()
+            If Campos.Count = 0 Then Throw New Lista_Esta_Vazia("Layout", "O layout escolhido não tem campos.")
+            Dim Movimento = Contexto.Set(Of Movimento)().AsNoTracking().FirstOrDefault(Function(M) M.Ordem = Ordem_Movimento)
+            If Movimento Is Nothing Then Throw New Lista_Esta_Vazia("Movimento", "Não há movimento para imprimir.")
+            Dim Itens = Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking().Where(Function(I) I.Ordem_Movimento = Ordem_Movimento AndAlso Not I.Linha_Excluida).ToList()
+            Dim Ordem_Cli_For = Movimento.Ordem_Cli_For
+            Dim Cliente = Contexto.Set(Of Cli_For)().AsNoTracking().FirstOrDefault(Function(C) C.Ordem = Ordem_Cli_For)
+            If Tipo = Tipos_Relatorio.Tipo_Movimento_Financeiro Then
+                Dim Acertos = Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Where(Function(F) F.Ordem_Movimento = Ordem_Movimento).Select(Function(F) F.Ordem)
+                Dim Contas = Contexto.Set(Of Financeiro_Contas)().AsNoTracking().
+                    Where(Function(C) Acertos.Contains(C.Ordem_Formas_Recebimento_Pagamento) AndAlso (Tipo_Relatorio = "" OrElse C.Tipo = Tipo_Relatorio)).
+                    OrderBy(Function(C) C.Data_Vencimento).ToList()
+                If Contas.Count = 0 Then Throw New Lista_Esta_Vazia("Contas", "O movimento não tem contas deste tipo para imprimir.")
+                For Each Conta In Contas
+                    Linhas.AddRange(Montar_Texto(Campos, {Conta, Movimento, Cliente}, Itens))
+                    Linhas.Add("")
+                Next
+            Else
+                Linhas.AddRange(Montar_Texto(Campos, {Movimento, Cliente}, Itens))
+            End If
+        End Using
+        Dim Modelo As New Modelo_Relatorio("")
+        Modelo.Coluna("Texto", "")
+        Relatorio.Abrir(Linhas.Select(Function(L) New With {.Texto = L}).ToList(), Modelo, Not Visualizar, Impressora:=Nome_Impressora)
+    End Sub
+
+    ''' <summary>The value of a field: the first of the rows given that has it, formatted; "" when none has it.</summary>
+    Public Function Valor_Campo(Registros As IEnumerable(Of Object), Campo As String) As String
+        For Each Registro In Registros
+            If Registro Is Nothing Then Continue For
+            Dim Propriedade = Registro.GetType().GetProperty(Campo, BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.IgnoreCase)
+            If Propriedade Is Nothing Then Continue For
+            Dim Valor = Propriedade.GetValue(Registro)
+            If Valor Is Nothing Then Return ""
+            If TypeOf Valor Is Date Then Return CDate(Valor).ToString("dd/MM/yyyy")
+            If TypeOf Valor Is Decimal Then Return CDec(Valor).ToString("N2")
+            Return Valor.ToString()
+        Next
+        Return ""
+    End Function
+
+    ''' <summary>
+    ''' The text of a layout for the rows given: each line's texts and fields at their columns; the repeating line's
+    ''' fields once per item (from the item first, then the rows).
+    ''' </summary>
+    Public Function Montar_Texto(Campos As IEnumerable(Of Layout_Impressao_Campos), Registros As IEnumerable(Of Object), Itens As IEnumerable(Of Object)) As List(Of String)
+        Dim Codigo = Function(T As Classe_Layout_Impressao.Tipos_Campo) CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(T))
+        Dim Texto = {Codigo(Classe_Layout_Impressao.Tipos_Campo.Texto), Codigo(Classe_Layout_Impressao.Tipos_Campo.Texto_Fixo)}
+        Dim Banco = Codigo(Classe_Layout_Impressao.Tipos_Campo.Campo_Banco)
+        Dim Repeticao = {Codigo(Classe_Layout_Impressao.Tipos_Campo.Linha_Repeticao), Codigo(Classe_Layout_Impressao.Tipos_Campo.Item)}
+        Dim Numero = Function(S As String) If(IsNumeric(S), CInt(S), 0)
+        Dim Escrever = Function(Da_Linha As IEnumerable(Of Layout_Impressao_Campos), Fontes As IEnumerable(Of Object)) As String
+                           Dim Linha As New Text.StringBuilder
+                           For Each Campo In Da_Linha.OrderBy(Function(C) Numero(C.Coluna))
+                               Dim Valor = If(Texto.Contains(Campo.Tipo_Campo), Campo.Campo_Nome, Valor_Campo(Fontes, Campo.Campo_Banco))
+                               If Linha.Length < Numero(Campo.Coluna) Then Linha.Append(" "c, Numero(Campo.Coluna) - Linha.Length) Else If Linha.Length > 0 Then Linha.Append(" ")
+                               Linha.Append(Valor)
+                           Next
+                           Return Linha.ToString()
+                       End Function
+        Dim Linhas As New List(Of String)
+        For Each Da_Linha In Campos.Where(Function(C) Texto.Contains(C.Tipo_Campo) OrElse C.Tipo_Campo = Banco OrElse Repeticao.Contains(C.Tipo_Campo)).
+                                    GroupBy(Function(C) Numero(C.Linha)).OrderBy(Function(G) G.Key)
+            If Da_Linha.Any(Function(C) Repeticao.Contains(C.Tipo_Campo)) Then
+                For Each Item In Itens
+                    Linhas.Add(Escrever(Da_Linha, {Item}.Concat(Registros)))
+                Next
+            Else
+                Linhas.Add(Escrever(Da_Linha, Registros))
+            End If
+        Next
+        Return Linhas
+    End Function
+
+End Module
