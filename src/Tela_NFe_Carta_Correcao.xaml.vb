@@ -194,7 +194,7 @@ Public Class Tela_NFe_Carta_Correcao
         NFe.empresa1.Text = Ambiente.Sistema.Nome_Empresa
         NFe.filial1.Text = Ambiente.Filial_Atual.Instancia.Codigo & " " & Ambiente.Filial_Atual.Instancia.Nome
 
-        Aplica_Imagem(NFe.imagem, False)
+        Aplica_Imagem(NFe.imagem, NFe.imagem.Location, NFe.imagem.Size)
 
         'data e hora de impressao
         Using Contexto = S9_Classe_Dados.Util.ContextoFactory.Conectar
