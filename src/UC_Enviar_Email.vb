@@ -196,12 +196,12 @@ Partial Public Class UC_Enviar_Email(Of Tipo_Controlador As {S9_Classes.IEnvio_E
         If Me.Controlador.Ordem_Configuracao_Email = 0 Then
             Tela.Exibir_Sem_Tela_Busca(Me._Container_Raiz, Me.Tela_Em_Si, True, False, True, True, Ambiente.Estilo_Borda_Fundo_Modulos.RGB)
             AddHandler Tela.B_Voltar.Click, Sub() S9_Funcoes.Modulo_Animacoes.Ocultar_TelaFilha(Tela, 300, 0,, S9_Funcoes.Animacoes.Tipo_Animacao.RemoveUsingLayout)
-            AddHandler Tela.Gravar_Servidor, Sub(Servidor, Tela_filha) Controlador_Incluir_Configuracoes_Email(Servidor)
+            AddHandler Tela.Gravar_Servidor, Sub(Servidor) Controlador_Incluir_Configuracoes_Email(Servidor)
         Else
             Tela.Exibir_Sem_Tela_Busca(Me._Container_Raiz, Me.Tela_Em_Si, False, False, True, True, Ambiente.Estilo_Borda_Fundo_Modulos.RGB)
             Tela.Editar(Me.Controlador.Ordem_Configuracao_Email, True, 0, True)
             AddHandler Tela.B_Voltar.Click, Sub() S9_Funcoes.Modulo_Animacoes.Ocultar_TelaFilha(Tela, 300, 0,, S9_Funcoes.Animacoes.Tipo_Animacao.RemoveUsingLayout)
-            AddHandler Tela.Gravar_Servidor, Sub(Servidor, Tela_filha) Controlador_Alterar_Configuracoes_Email(Servidor)
+            AddHandler Tela.Gravar_Servidor, Sub(Servidor) Controlador_Alterar_Configuracoes_Email(Servidor)
         End If
         AddHandler Tela.Fechou_Tela, Sub() Me.Combo_Config_Email.Focus()
     End Sub
