@@ -227,7 +227,7 @@ Partial Public Class UC_Movimento_Encomenda_Pedidos_Gerados
             ' Confirmacao True leads to the message preview; False shows the message returned by
             ' the layout screen.
             AddHandler Tela.Gravar_Layout,
-                Sub(Mensagem As String, Confirmacao As Boolean)
+                Sub(Layout As S9_Classe_Dados.Configuracoes_Email_Layout, Confirmacao As Boolean)
 
                     If Confirmacao Then
 
@@ -286,7 +286,7 @@ Partial Public Class UC_Movimento_Encomenda_Pedidos_Gerados
                         End If
                     Else
 
-                        S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", Mensagem, , , , , , , Button_Voltar)
+                        S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "O layout '" & Layout.Nome_Configuracao & "' foi gravado.", , , , , , , Button_Voltar)
 
                     End If
 

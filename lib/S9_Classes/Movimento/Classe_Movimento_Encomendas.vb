@@ -287,10 +287,10 @@ Public Class Classe_Movimento_Encomendas
     ''' <summary>
     ''' Finds the product of the code typed (Funcoes_Util_Dados.Encontra_Produto): the order takes it, with
     ''' its colour and size. A grade product named without its item raises Codigo_Incompleto_Grade; an
-    ''' unknown code, Campo_Incorreto on "Produto".
+    ''' unknown code, Campo_Incorreto on "Produto". Exigir_Item_Grade False takes the grade product itself.
     ''' </summary>
-    Public Sub Consulta_Produto(Codigo As String)
-        Dim Produto = Funcoes_Util_Dados.Encontra_Produto(Codigo)
+    Public Sub Consulta_Produto(Codigo As String, Optional Exigir_Item_Grade As Boolean = True)
+        Dim Produto = Funcoes_Util_Dados.Encontra_Produto(Codigo, Ignorar_Codigo_Incompleto_Grade:=Not Exigir_Item_Grade)
         If Not Produto.Existe Then Throw New Campo_Incorreto("Produto", "Produto '" & Codigo & "' não encontrado.")
         Linha.Ordem_Prod_Serv = Produto.Ordem
         Linha.Ordem_Cor = Produto.Ordem_Cor

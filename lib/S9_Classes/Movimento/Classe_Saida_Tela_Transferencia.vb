@@ -312,4 +312,26 @@ Public Class Classe_Saida_Tela_Transferencia
             Select(Function(T) New Movimento_Transferencia_Detalhes With {.Ordem = T.Ordem, .Numero = T.Numero, .Ordem_Movimento = T.Ordem_Movimento, .Descricao = T.Descricao, .Situacao = T.Situacao, .Data = T.Data_Transferencia}).AsQueryable()
     End Function
 
+#Region "Foto do produto"
+    Private _Foto_Produto_Atual As String
+
+    ''' <summary>The picture (Base64) of the product being entered in the transfer (Nothing: none).</summary>
+    Public Property Foto_Produto_Atual As String
+        Get
+            Return _Foto_Produto_Atual
+        End Get
+        Set(value As String)
+            _Foto_Produto_Atual = value
+            Envia_Propriedade_Alterada("Foto_Produto_Atual")
+        End Set
+    End Property
+
+    ''' <summary>Shows the first picture the product keeps (Nothing when it keeps none).</summary>
+    Public Sub Carrega_Foto_Produto_Transferencia(Ordem_Prod_Serv As Integer)
+        Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+            Foto_Produto_Atual = Contexto.Set(Of Prod_Serv_Fotos)().Where(Function(F) F.Ordem_Prod_Serv = Ordem_Prod_Serv).OrderBy(Function(F) F.Ordem).Select(Function(F) F.Foto).FirstOrDefault()
+        End Using
+    End Sub
+#End Region
+
 End Class
