@@ -32,6 +32,8 @@ Public MustInherit Class Classe_Movimento
     Private _Controlador_Checkout As Classe_Movimento_Checkout
 
     Public Event Gravacao_Concluida(Erro As Exception)
+    ''' <summary>The movement's items were read with it (Acha1).</summary>
+    Public Event Controlador_Itens_Pesquisa_Concluida()
     Public Event Concluiu_Acha1_Operacao()
     ''' <summary>The operation changed, so whether its notes are called attention to may have too (Controlador_Operacoes.Exibir_Detalhes).</summary>
     Public Event Exibir_Detalhe_Operacao_Mudou()
@@ -687,6 +689,7 @@ Public MustInherit Class Classe_Movimento
         _Controlador_DAV = Nothing
         Controlador_Itens.Controlador_Movimento = Me
         Controlador_Itens.Pesquisar()
+        RaiseEvent Controlador_Itens_Pesquisa_Concluida()
         ' The row keeps who held the movement when it was read (the screen decides by it); the
         ' current employee takes it now when it was free, or waits in its queue.
         Controlador_Checkout.Tomar_Movimento(Linha.Ordem)
