@@ -21,6 +21,7 @@ Partial Public Class ProdServDialogScreen
 
         Tela_Pai.Controlador_Produtos.Inicializa_Edicao()
         Tela_Pai.Controlador_Produtos.Controlador_Edicoes.Ordem_ProdServ = Ordem_ProdServ
+        DataContext = Tela_Pai.Controlador_Produtos.Controlador_Edicoes
 
         _DChecker.Container = Tela_Em_Si
 
