@@ -88,9 +88,9 @@ Public Class DesignerHostControl
                                                 Me.Tela_Em_Si_Digita_Grade,
                                                 "Cores - Busca",
                                                 Me.B_Ok,
-                                                Filtro_Inicial:=Me.Buscar_Cor.Text,
-                                              Margin:=New Thickness(200, 70, 200, 70),
-                                              Controle_Foco_Retorno:=Me.Buscar_Cor)
+                                                Texto_Busca_Inicial:=Me.Buscar_Cor.Text,
+                                              margem_form_de_busca:=New Thickness(200, 70, 200, 70),
+                                              Controle_Retorno:=Me.Buscar_Cor)
 
     End Sub
 

@@ -42,4 +42,10 @@ Public Class Hub_Entrada_Nota_Terceiro_Testes
         Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Incorreto)(Function() Classe_Movimento_Entrada_Tela_Entrada.Ler_Linha_Texto("B7;x"))
     End Sub
 
+    <Fact>
+    Public Sub Grade_Do_XML_Falta_O_Que_Os_Itens_Nao_Cobrem()
+        Assert.Equal(4D, Classe_Importacao_Xml_Grades.Restante(10, {2D, 4D}))
+        Assert.Equal(0D, Classe_Importacao_Xml_Grades.Restante(5, {3D, 4D}))
+    End Sub
+
 End Class
