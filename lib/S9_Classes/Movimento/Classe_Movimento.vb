@@ -1500,4 +1500,18 @@ Public MustInherit Class Classe_Movimento
     End Function
 #End Region
 
+#Region "Cancelar"
+    ''' <summary>The budget repriced and written elsewhere stops being edited here: the movement is freed for the others (Controlador_Checkout).</summary>
+    Public Sub Cancela_Orcamento()
+        If Linha IsNot Nothing AndAlso Linha.Ordem <> 0 Then Controlador_Checkout.Fechou_Movimento(Linha.Ordem)
+        Movimento_Alterado = False
+    End Sub
+
+    ''' <summary>The screen gives the movement up without writing it: it is freed for the others and a new one starts.</summary>
+    Public Sub Cancelar()
+        If Linha IsNot Nothing AndAlso Linha.Ordem <> 0 Then Controlador_Checkout.Fechou_Movimento(Linha.Ordem)
+        Nova_Linha()
+    End Sub
+#End Region
+
 End Class
