@@ -71,6 +71,20 @@ Public Class UC_Contagem_Produtos_Series
 
     End Sub
 
+    ''' <summary>
+    ''' The magnifier of the serial box: the series of this item's product in the current branch, starting from the text
+    ''' typed; the one chosen fills the box (Selecionou_Entidade). One search at a time.
+    ''' </summary>
+    Private Sub TextBox_Serie_Clicou_Lupa(sender As Object, e As RoutedEventArgs)
+        If Me._Pesquisando Then Exit Sub
+        Me._Pesquisando = True
+        Dim Produto = Me.Contagem_Item.Ordem_Prod_Serv.GetValueOrDefault()
+        Dim Filial = S9_Ambiente.Ambiente.Filial_Atual.Instancia.Ordem
+        Me._Tela_Pesquisa = New Tela_Busca_Basicos(Of View_Prod_Serv_Series, View_Prod_Serv_Series)(
+            Me.Tela_Raiz, Me.Tela_Em_Si, "Séries - Busca", Me.Button_Criar_Serie, Nothing, Me.TextBox_Serie.Text, Nothing,
+            Function(S) S.Ordem_Prod_Serv = Produto AndAlso S.Ordem_Filial = Filial, {"Serie"}, "Serie", {"Serie"})
+    End Sub
+
     Private Sub _Tela_Pesquisa_Fechou_Janela() Handles _Tela_Pesquisa.Fechou_Janela
         Me._Pesquisando = False
     End Sub
