@@ -22,16 +22,6 @@ Public Class Classe_Movimento_Saida_Tela_Saida
         _Somente_Busca = Somente_Busca
     End Sub
 
-    ''' <summary>The items of the sale were read (the items controller finished its search).</summary>
-    Public Event Controlador_Itens_Pesquisa_Concluida()
-
-    ''' <summary>Reads the sale with its items; once read, tells that its items were read (Controlador_Itens_Pesquisa_Concluida).</summary>
-    Public Overrides Function Acha1(Ordem As Long, Optional Incluir As String() = Nothing, Optional Novo_Contexto As Boolean = False) As Boolean
-        If Not MyBase.Acha1(Ordem, Incluir, Novo_Contexto) Then Return False
-        RaiseEvent Controlador_Itens_Pesquisa_Concluida()
-        Return True
-    End Function
-
     ''' <summary>True for a controller used only to search movements.</summary>
     Public ReadOnly Property Somente_Busca As Boolean
         Get
