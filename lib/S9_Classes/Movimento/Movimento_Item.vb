@@ -514,10 +514,11 @@ Public Class Movimento_Item
 #Region "FCI"
     Private _Controlador_Prod_Serv_FCI As Classe_Prod_Serv_FCI
 
-    ''' <summary>The FCI numbers of the item's product.</summary>
+    ''' <summary>The FCI numbers of the item's product (it searches those of the item's product).</summary>
     Public ReadOnly Property Controlador_Prod_Serv_FCI As Classe_Prod_Serv_FCI
         Get
             If _Controlador_Prod_Serv_FCI Is Nothing Then _Controlador_Prod_Serv_FCI = New Classe_Prod_Serv_FCI
+            _Controlador_Prod_Serv_FCI.Ordem_Prod_Serv = _Linha_Banco_Dados.Ordem_Prod_Serv
             Return _Controlador_Prod_Serv_FCI
         End Get
     End Property
