@@ -282,7 +282,7 @@ Partial Public Class AccountEntryScreen
     End Sub
 
     Private Async Sub Mostrar_Mensagem_Cartao_Bloqueado()
-        Await Dialogo.Exibir(_UC_Contas_Pagar_Geral_Ler_Cheques, "Não é possível baixar essa conta pois o cartão foi bloqueado! Verifique o motivo no nosso site ou envie um email para suporte@empresa.example", "Atenção")
+        Await Dialogo.ExibirAsync(_UC_Contas_Pagar_Geral_Ler_Cheques, Nothing, "Atenção", "Não é possível baixar essa conta pois o cartão foi bloqueado! Verifique o motivo no nosso site ou envie um email para suporte@empresa.example")
     End Sub
 
 #Region "Logs"

@@ -23,4 +23,14 @@ Public Class Cartoes_Movimento_Testes
         Assert.Equal("Valor", Assert.Throws(Of Campo_Incorreto)(Sub() Controlador.Verificar_Forma_Pagamento_Cartao()).Nome_Campo)
     End Sub
 
+    <Fact>
+    Public Sub Pagamento_So_Passa_Quando_Cobre_O_Que_Falta()
+        Dim Conta As New Informacoes_Contas_Recebimento_Pagamento With {.Valor_Conta = 80D, .Data_Vencimento = Date.Today, .Ordem_Cli_For = 1}
+        Dim Controlador As New Classe_Formas_Recebimento_Pagamento_v2(Pagar_Receber.Pagar, Tela_De_Origem.Contas_A_Pagar, 0, 0, 0,
+                                                                      New ObservableCollection(Of Informacoes_Contas_Recebimento_Pagamento) From {Conta})
+        Assert.Equal("Valor", Assert.Throws(Of Campo_Incorreto)(Sub() Controlador.Validar_Dados()).Nome_Campo)
+        Controlador.Linha.Dinheiro_Valor = 80D
+        Controlador.Validar_Dados()
+    End Sub
+
 End Class

@@ -254,6 +254,21 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
         End Get
     End Property
 
+    ''' <summary>Reads the account Ordem again; Novo_Contexto: in a fresh context, dropping unsaved changes.</summary>
+    Public Overloads Function Acha1(Ordem As Long, Novo_Contexto As Boolean) As Boolean
+        Return Acha1(Ordem, Nothing, Novo_Contexto)
+    End Function
+
+    ''' <summary>Where the account in edition was passed on from (Verifica_Origem_Repasse), read by Pesquisar_Dados_Repasse_Cheque.</summary>
+    Public Property Origem_Repasse As KeyValuePair(Of Enum_Tela_Origem_Repasse, Integer)
+
+    ''' <summary>Reads where the cheque in edition was passed on from into Origem_Repasse (nothing to read without one).</summary>
+    Public Async Function Pesquisar_Dados_Repasse_Cheque() As Task
+        If Linha Is Nothing OrElse Linha.Ordem = 0 Then Exit Function
+        Origem_Repasse = Await Verifica_Origem_Repasse(Linha.Ordem)
+        Envia_Propriedade_Alterada("Origem_Repasse")
+    End Function
+
     ''' <summary>Takes the account chosen in the list into edition.</summary>
     Public Sub Edita_Item_Lista(Item As IFinanceiro_Contas)
         If Item Is Nothing Then Exit Sub

@@ -700,6 +700,14 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     End Sub
 
     ''' <summary>
+    ''' The payment typed covers what is to be paid: raises Campo_Incorreto (Valor) while some of it has no form of
+    ''' payment yet.
+    ''' </summary>
+    Public Sub Validar_Dados()
+        If Valor_Faltante > 0 Then Throw New Campo_Incorreto("Valor", "Falta informar a forma de pagamento de " & Valor_Faltante.ToString("N2") & ".")
+    End Sub
+
+    ''' <summary>
     ''' The check of the settlement against the web finance service of the web edition. This edition keeps its
     ''' finance in its own database and has no such service set, so there is nothing to agree with: True, and the
     ''' balloon (Balao) gets no message.
