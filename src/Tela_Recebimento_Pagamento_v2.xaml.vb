@@ -515,6 +515,12 @@ Public Class ReceiptPaymentScreen
         Controlador.Linha.Conta_Caderno_Valor += Controlador.Valor_Faltante
         Slider_Menu.Seleciona_UserControl(Of UC_Rec_Dinheiro_v2)(Nothing, Nothing)
     End Sub
+
+    ''' <summary>Chooses the cash form: the cash tab is shown (while it is enabled), with nothing added to it.</summary>
+    Public Sub Forma_Dinheiro()
+        If Not Aba_Dinheiro.IsEnabled Then Return
+        Slider_Menu.Seleciona_UserControl(Of UC_Rec_Dinheiro_v2)(Nothing, Nothing)
+    End Sub
 #End Region
 
 #Region "Erros"

@@ -688,6 +688,13 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
 
 #Region "Verificações do movimento"
 
+    ''' <summary>The installment plan made for the settlement (its installments), Nothing while none was made.</summary>
+    Public ReadOnly Property Parcelamento As Classe_Formas_Recebimento_Pagamento_Parcela_v2
+        Get
+            Return If(Controlador_Parcelamento IsNot Nothing AndAlso Controlador_Parcelamento.Lista_Formas_Contas.Count > 0, Controlador_Parcelamento, Nothing)
+        End Get
+    End Property
+
     ''' <summary>
     ''' Before a movement is written with its settlement: every card slip must name its card (administrator) and
     ''' carry a value above zero. Raises Campo_Obrigatorio_Branco (Cartão) or Campo_Incorreto (Valor) otherwise.
