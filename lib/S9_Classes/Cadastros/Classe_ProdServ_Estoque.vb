@@ -22,13 +22,7 @@ Public Class Classe_ProdServ_Estoque
     ''' every branch).
     ''' </summary>
     Public Shared Function Saldo(Itens As IQueryable(Of View_Movimento_Prod_Serv), Movimentos As IQueryable(Of Movimento), Ordem_Prod_Serv As Integer, Ordem_Filial As Integer) As Decimal
-        Dim Entrada = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada))
-        Dim Efetivados = From I In Itens
-                         Join M In Movimentos On I.Ordem_Movimento Equals M.Ordem
-                         Where I.Ordem_Prod_Serv = Ordem_Prod_Serv AndAlso I.Estoque_Efetivado <> 0 AndAlso Not I.Linha_Excluida AndAlso
-                               (Ordem_Filial = 0 OrElse M.Ordem_Filial = Ordem_Filial)
-                         Select If(M.Tipo_Operacao = Entrada, I.Quantidade, -I.Quantidade)
-        Return If(Efetivados.Sum(Function(Q) CType(Q, Decimal?)), 0D)
+        Return S9_Utilitarios_Dados.Funcoes_Util_Dados.Saldo_Estoque(Itens, Movimentos, Nothing, Nothing, Ordem_Filial, Ordem_Prod_Serv, 0, 0, 0, 0, 0, 0)
     End Function
 
     ''' <summary>Whether the product's stock was started: some movement effected its stock.</summary>
