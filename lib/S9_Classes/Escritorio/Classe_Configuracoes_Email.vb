@@ -190,6 +190,23 @@ Public Class Classe_Configuracoes_Email
         Return Mensagem
     End Function
 
+    ''' <summary>The server settings of that key, or (0) the first ones registered; Nothing when there are none.</summary>
+    Public Shared Function Configuracao_Ou_Primeira(Contexto As S9DbContext, Ordem As Integer) As Configuracoes_Email
+        If Ordem <> 0 Then Return Contexto.Set(Of Configuracoes_Email)().AsNoTracking().FirstOrDefault(Function(C) C.Ordem = Ordem)
+        Return Contexto.Set(Of Configuracoes_Email)().AsNoTracking().OrderBy(Function(C) C.Ordem).FirstOrDefault()
+    End Function
+
+    ''' <summary>Sends the plain text to each address, with the document (XML text) attached under its file name.</summary>
+    Public Shared Sub Enviar_Com_Xml(Config As Configuracoes_Email, Destinos As IEnumerable(Of String), Assunto As String, Texto As String, Xml As String, Nome_Arquivo As String)
+        For Each Destino In Destinos
+            Using Cliente = Cliente_Smtp(Config), Mensagem = Nova_Mensagem(Config, Destino, Assunto, Texto)
+                Mensagem.IsBodyHtml = False
+                Mensagem.Attachments.Add(New Attachment(New IO.MemoryStream(Encoding.UTF8.GetBytes(Xml)), Nome_Arquivo, "application/xml"))
+                Cliente.Send(Mensagem)
+            End Using
+        Next
+    End Sub
+
     ''' <summary>
     ''' Sends a test e-mail with the current settings to their reply address; Processo_Concluido_Email_Teste tells
     ''' how it went.

@@ -24,6 +24,20 @@ Public Class Classe_Configuracoes_Email_Layout
         Return If(Tipo Is Nothing, "", Tipo.ToString())
     End Function
 
+    ''' <summary>The layout of that key, or (0) the default layout of the kind of e-mail; Nothing when there is none.</summary>
+    Public Shared Function Layout_Ou_Padrao(Contexto As S9DbContext, Ordem As Integer, Tipo As Object) As Configuracoes_Email_Layout
+        If Ordem <> 0 Then Return Contexto.Set(Of Configuracoes_Email_Layout)().AsNoTracking().FirstOrDefault(Function(L) L.Ordem = Ordem)
+        Dim Codigo = Codigo_Tipo(Tipo)
+        Return Contexto.Set(Of Configuracoes_Email_Layout)().AsNoTracking().Where(Function(L) L.Codigo_Configuracao = Codigo).
+            OrderByDescending(Function(L) L.Configuracao_Padrao).FirstOrDefault()
+    End Function
+
+    ''' <summary>The text of an e-mail: the layout's header, the body and the layout's footer (the body alone without a layout).</summary>
+    Public Shared Function Texto_Com_Layout(Layout As Configuracoes_Email_Layout, Corpo As String) As String
+        If Layout Is Nothing Then Return Corpo
+        Return Layout.Texto_cabecalho & vbCrLf & vbCrLf & Corpo & vbCrLf & vbCrLf & Layout.Texto_rodape
+    End Function
+
     ''' <summary>The e-mail permissions the layout is edited under (given by the sending screen; none: the layouts screen's own).</summary>
     Public Property Permissoes As Permissoes_Email
 

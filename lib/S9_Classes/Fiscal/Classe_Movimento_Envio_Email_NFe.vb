@@ -60,12 +60,8 @@ Public Class Classe_Movimento_Envio_Email_NFe
     ''' <summary>The layout chosen, or the default e-mail layout; Nothing when there is none.</summary>
     Public ReadOnly Property Configuracao_Email_Layout As Configuracoes_Email_Layout
         Get
-            Dim Ordem = Ordem_Configuracao_Email_Layout
-            Dim Codigo = Classe_Configuracoes_Email_Layout.Codigo_Tipo(Enumerador.Tipo_Tela_Email.EMAIL)
             Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
-                If Ordem <> 0 Then Return Contexto.Set(Of Configuracoes_Email_Layout)().AsNoTracking().FirstOrDefault(Function(L) L.Ordem = Ordem)
-                Return Contexto.Set(Of Configuracoes_Email_Layout)().AsNoTracking().Where(Function(L) L.Codigo_Configuracao = Codigo).
-                    OrderByDescending(Function(L) L.Configuracao_Padrao).FirstOrDefault()
+                Return Classe_Configuracoes_Email_Layout.Layout_Ou_Padrao(Contexto, Ordem_Configuracao_Email_Layout, Enumerador.Tipo_Tela_Email.EMAIL)
             End Using
         End Get
     End Property

@@ -1,6 +1,4 @@
 Imports System.Collections.ObjectModel
-Imports System.IO
-Imports System.Net.Mail
 Imports System.Threading.Tasks
 Imports JaltaRio_Classe_Dados
 Imports S9_Ambiente
@@ -133,25 +131,15 @@ Public Class Classe_Movimento_Envio_Email_SAT
         Dim CFe = Movimento.Controlador_Documentos_Fiscais.Linha
         Dim Destinos = Lista_Emails.ToList()
         Dim Ordem_Config = Ordem_Configuracao_Email, Ordem_Layout = Ordem_Configuracao_Email_Layout
-        Dim Codigo = Classe_Configuracoes_Email_Layout.Codigo_Tipo(Enumerador.Tipo_Tela_Email.SAT)
         Return Task.Run(Sub()
                             Try
                                 Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
-                                    Dim Config = If(Ordem_Config <> 0, Contexto.Set(Of Configuracoes_Email)().AsNoTracking().FirstOrDefault(Function(C) C.Ordem = Ordem_Config),
-                                                    Contexto.Set(Of Configuracoes_Email)().AsNoTracking().OrderBy(Function(C) C.Ordem).FirstOrDefault())
+                                    Dim Config = Classe_Configuracoes_Email.Configuracao_Ou_Primeira(Contexto, Ordem_Config)
                                     If Config Is Nothing Then Throw New InvalidOperationException("Não há configuração de e-mail cadastrada.")
-                                    Dim Layout = If(Ordem_Layout <> 0, Contexto.Set(Of Configuracoes_Email_Layout)().AsNoTracking().FirstOrDefault(Function(L) L.Ordem = Ordem_Layout),
-                                                    Contexto.Set(Of Configuracoes_Email_Layout)().AsNoTracking().Where(Function(L) L.Codigo_Configuracao = Codigo).OrderByDescending(Function(L) L.Configuracao_Padrao).FirstOrDefault())
+                                    Dim Layout = Classe_Configuracoes_Email_Layout.Layout_Ou_Padrao(Contexto, Ordem_Layout, Enumerador.Tipo_Tela_Email.SAT)
                                     Dim Assunto As String = If(Layout Is Nothing OrElse String.IsNullOrEmpty(Layout.Assunto), "CF-e-SAT nº " & CFe.Numero, Layout.Assunto)
-                                    Dim Texto As String = If(Layout Is Nothing, "", Layout.Texto_cabecalho & vbCrLf & vbCrLf) & "CF-e-SAT nº " & CFe.Numero & vbCrLf &
-                                                          "Chave de acesso: " & CFe.Chave_Acesso & If(Layout Is Nothing, "", vbCrLf & vbCrLf & Layout.Texto_rodape)
-                                    For Each Destino In Destinos
-                                        Using Cliente = Classe_Configuracoes_Email.Cliente_Smtp(Config), Mensagem = Classe_Configuracoes_Email.Nova_Mensagem(Config, Destino, Assunto, Texto)
-                                            Mensagem.IsBodyHtml = False
-                                            Mensagem.Attachments.Add(New Attachment(New MemoryStream(Text.Encoding.UTF8.GetBytes(CFe.XML_Autorizacao)), "CFe" & CFe.Chave_Acesso & ".xml", "application/xml"))
-                                            Cliente.Send(Mensagem)
-                                        End Using
-                                    Next
+                                    Dim Texto As String = Classe_Configuracoes_Email_Layout.Texto_Com_Layout(Layout, "CF-e-SAT nº " & CFe.Numero & vbCrLf & "Chave de acesso: " & CFe.Chave_Acesso)
+                                    Classe_Configuracoes_Email.Enviar_Com_Xml(Config, Destinos, Assunto, Texto, CFe.XML_Autorizacao, "CFe" & CFe.Chave_Acesso & ".xml")
                                 End Using
                                 Enviou = True
                                 _Controlador_SAT.Mensagem = "E-mail enviado."

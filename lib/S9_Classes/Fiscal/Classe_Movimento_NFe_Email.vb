@@ -1,5 +1,3 @@
-Imports System.IO
-Imports System.Net.Mail
 Imports System.Threading.Tasks
 Imports S9_Ambiente
 Imports S9_Classe_Dados
@@ -53,21 +51,13 @@ Public Class Classe_Movimento_NFe_Email
         Return Task.Run(Function()
                             Try
                                 Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
-                                    Dim Config = If(Ordem_Config <> 0, Contexto.Set(Of Configuracoes_Email)().AsNoTracking().FirstOrDefault(Function(C) C.Ordem = Ordem_Config),
-                                                    Contexto.Set(Of Configuracoes_Email)().AsNoTracking().OrderBy(Function(C) C.Ordem).FirstOrDefault())
+                                    Dim Config = Classe_Configuracoes_Email.Configuracao_Ou_Primeira(Contexto, Ordem_Config)
                                     If Config Is Nothing Then Return Falha(Enum_Erro.SEM_CONFIGURACAO, "Não há configuração de e-mail cadastrada.").Result
                                     Dim Documento As String = If(Nota.Modelo = "65", "NFC-e", "NF-e")
                                     Dim Assunto As String = If(Layout Is Nothing OrElse String.IsNullOrEmpty(Layout.Assunto), Documento & " nº " & Nota.Numero, Layout.Assunto)
-                                    Dim Texto As String = If(Layout Is Nothing, "", Layout.Texto_cabecalho & vbCrLf & vbCrLf) &
-                                                          Documento & " nº " & Nota.Numero & " série " & Nota.Serie & vbCrLf & "Chave de acesso: " & Nota.Chave_Acesso &
-                                                          If(Layout Is Nothing, "", vbCrLf & vbCrLf & Layout.Texto_rodape)
-                                    For Each Destino In Destinos
-                                        Using Cliente = Classe_Configuracoes_Email.Cliente_Smtp(Config), Mensagem = Classe_Configuracoes_Email.Nova_Mensagem(Config, Destino, Assunto, Texto)
-                                            Mensagem.IsBodyHtml = False
-                                            Mensagem.Attachments.Add(New Attachment(New MemoryStream(Text.Encoding.UTF8.GetBytes(Nota.XML_NFe)), Nota.Chave_Acesso & "-procNFe.xml", "application/xml"))
-                                            Cliente.Send(Mensagem)
-                                        End Using
-                                    Next
+                                    Dim Texto As String = Classe_Configuracoes_Email_Layout.Texto_Com_Layout(Layout,
+                                                          Documento & " nº " & Nota.Numero & " série " & Nota.Serie & vbCrLf & "Chave de acesso: " & Nota.Chave_Acesso)
+                                    Classe_Configuracoes_Email.Enviar_Com_Xml(Config, Destinos, Assunto, Texto, Nota.XML_NFe, Nota.Chave_Acesso & "-procNFe.xml")
                                 End Using
                                 _Envio.Controlador_NFe.Mensagem = "E-mail enviado."
                                 Return Enum_Erro.OK

@@ -189,13 +189,10 @@ Public Class Classe_Movimento_Encomendas_Pedido_Compra
 
     ''' <summary>The e-mail settings and layout must exist; the message is built from the layout.</summary>
     Public Sub Validar_Email()
-        Dim Codigo = Classe_Configuracoes_Email_Layout.Codigo_Tipo(Enumerador.Tipo_Tela_Email.Movimento_Encomenda)
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
             If Ordem_Configuracao_Email = 0 Then Ordem_Configuracao_Email = Contexto.Set(Of Configuracoes_Email)().OrderBy(Function(C) C.Ordem).Select(Function(C) C.Ordem).FirstOrDefault()
             If Ordem_Configuracao_Email = 0 Then Throw New Campo_Obrigatorio_Branco("Configuração de E-mail", "Não há configuração de e-mail cadastrada.")
-            Dim Ordem_Layout = Ordem_Configuracao_Email_Layout
-            Dim Layout = If(Ordem_Layout <> 0, Contexto.Set(Of Configuracoes_Email_Layout)().FirstOrDefault(Function(L) L.Ordem = Ordem_Layout),
-                            Contexto.Set(Of Configuracoes_Email_Layout)().Where(Function(L) L.Codigo_Configuracao = Codigo).OrderByDescending(Function(L) L.Configuracao_Padrao).FirstOrDefault())
+            Dim Layout = Classe_Configuracoes_Email_Layout.Layout_Ou_Padrao(Contexto, Ordem_Configuracao_Email_Layout, Enumerador.Tipo_Tela_Email.Movimento_Encomenda)
             If Layout Is Nothing Then Throw New Campo_Obrigatorio_Branco("Layout de E-mail", "Não há layout de e-mail das encomendas cadastrado.")
             Ordem_Configuracao_Email_Layout = Layout.Ordem
             Email_Enviado.Ordem_Configuracao_Email = Ordem_Configuracao_Email
