@@ -39,6 +39,17 @@ Partial Public Class ServiceOrderImportScreen
 
     Public ReadOnly Property Container_Desabilitar As Grid
 
+    ''' <summary>Opens the search of the service orders over the screen that asks for it (a sale, a service order); focus goes back to Retorno_Foco when it closes.</summary>
+    Public Sub New(Aberta_Por As Aberta_Por, Container As Grid, Container_Desabilitar As Grid, Retorno_Foco As UIElement)
+        InitializeComponent()
+        _Controlador_OS = New Classe_Saida_Tela_Ordem_Servico
+        Me.Container = Container
+        Me.Container_Desabilitar = Container_Desabilitar
+        _Retorno_Foco = Retorno_Foco
+        DataContext = Me
+        Exibir_Tela(Me, Container, Container_Desabilitar, True, 300, 0, True, Nothing, Nothing, True, Nothing)
+    End Sub
+
     Private Sub Tela_Importa_Ordem_Servico_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         ' Mark every key handled up front; Case Else clears the flag so unlisted keys keep
         ' bubbling. A disabled grid still swallows F7 and F8 through the early Return.

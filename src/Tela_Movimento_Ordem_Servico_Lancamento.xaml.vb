@@ -664,7 +664,7 @@ Public Class Tela_Movimento_Ordem_Servico_Lancamento
                 If Me.B_Gravar.Visibility = Visibility.Visible Then
                     Me._UC_Geral.Cliente_Busca.Focus()
                 Else
-                    Me._UC_Problema.TextBox_Descricao_Problema.Focus()
+                    Me._UC_Problema.Problema_Box1.Focus()
                 End If
 
                 ' Setting Valida_Gravacao to False stops this save from going ahead right away.

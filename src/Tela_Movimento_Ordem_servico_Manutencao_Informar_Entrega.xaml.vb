@@ -19,7 +19,7 @@ Public Class Tela_Movimento_Ordem_Servico_Manutencao_Informar_Entrega
     ''' in the field; Cancel resets that detail's key to 0.
     ''' </summary>
     Private Sub Funcionario_Entrega_Busca_Clicou_Lupa(sender As Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles Funcionario_Entrega_Busca.Clicou_Lupa
-        Dim Tel = DirectCast(Tela_Pai.Controlador, Classe_Saida_Tela_Ordem_Servico)
+        Dim Tel = DirectCast(Tela_Pai.Controlador, S9_Classes.Classe_Saida_Tela_Ordem_Servico)
         Tel.Controlador_Movimento_Ordem_Servico.Detalhe_Funcionario_Entrega.Selecionar(Tela_Pai.Tela_Raiz,
                                                                                         Tela_Pai.Tela_Em_Si,
                                                                                         "Funcionários - Busca",
@@ -92,7 +92,7 @@ Public Class Tela_Movimento_Ordem_Servico_Manutencao_Informar_Entrega
 
         ' A later Loaded, after the control is re-added, does not overwrite a date the user has
         ' already changed.
-        DirectCast(Tela_Pai.Controlador, Classe_Saida_Tela_Ordem_Servico).Controlador_Movimento_Ordem_Servico.Linha.Entregue_Data = DirectCast(Tela_Pai.Controlador, Classe_Saida_Tela_Ordem_Servico).Controlador_Movimento_Ordem_Servico.MSSQL_GetDate
+        DirectCast(Tela_Pai.Controlador, S9_Classes.Classe_Saida_Tela_Ordem_Servico).Controlador_Movimento_Ordem_Servico.Linha.Entregue_Data = DirectCast(Tela_Pai.Controlador, S9_Classes.Classe_Saida_Tela_Ordem_Servico).Controlador_Movimento_Ordem_Servico.MSSQL_GetDate
 
     End Sub
 
@@ -106,9 +106,9 @@ Public Class Tela_Movimento_Ordem_Servico_Manutencao_Informar_Entrega
     ''' </summary>
     Private Sub B_Cancelar_Entrega_Click() Handles B_Cancelar_Entrega.Click
 
-        DirectCast(Tela_Pai.Controlador, Classe_Saida_Tela_Ordem_Servico).Controlador_Movimento_Ordem_Servico.Linha.Entregue_Data = Nothing
-        DirectCast(Tela_Pai.Controlador, Classe_Saida_Tela_Ordem_Servico).Controlador_Movimento_Ordem_Servico.Linha.Entregue_Para = ""
-        DirectCast(Tela_Pai.Controlador, Classe_Saida_Tela_Ordem_Servico).Controlador_Movimento_Ordem_Servico.Detalhe_Funcionario_Entrega.Valor_Chave = 0
+        DirectCast(Tela_Pai.Controlador, S9_Classes.Classe_Saida_Tela_Ordem_Servico).Controlador_Movimento_Ordem_Servico.Linha.Entregue_Data = Nothing
+        DirectCast(Tela_Pai.Controlador, S9_Classes.Classe_Saida_Tela_Ordem_Servico).Controlador_Movimento_Ordem_Servico.Linha.Entregue_Para = ""
+        DirectCast(Tela_Pai.Controlador, S9_Classes.Classe_Saida_Tela_Ordem_Servico).Controlador_Movimento_Ordem_Servico.Detalhe_Funcionario_Entrega.Valor_Chave = 0
 
         Tela_Pai.Remove_Tela_Informar_Entrega_OS()
 
@@ -131,7 +131,7 @@ Public Class Tela_Movimento_Ordem_Servico_Manutencao_Informar_Entrega
             Tela_Pai.Controlador.Validar_Dados_Entrega()
 
             ' Grava.
-            DirectCast(Tela_Pai.Controlador, Classe_Saida_Tela_Ordem_Servico).Controlador_Movimento_Ordem_Servico.Gravar_Linha(Tela_Pai.Controlador.Linha.Ordem)
+            DirectCast(Tela_Pai.Controlador, S9_Classes.Classe_Saida_Tela_Ordem_Servico).Controlador_Movimento_Ordem_Servico.Gravar_Linha(Tela_Pai.Controlador.Linha.Ordem)
 
             ' ========================================================================================================
             ' 2019-09-26
