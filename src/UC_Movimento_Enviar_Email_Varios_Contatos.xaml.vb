@@ -210,6 +210,34 @@ Partial Public Class UC_Movimento_Enviar_Email_Varios_Contatos
 
     End Sub
 
+    ''' <summary>
+    ''' A layout written or taken in the layout screen becomes the e-mail's; after Enviar it is the layout the e-mail
+    ''' goes with, as the user left it.
+    ''' </summary>
+    Private Async Sub Grava_Layout_Email(ByVal Layout As S9_Classe_Dados.Configuracoes_Email_Layout, ByVal Tela_Filha As Boolean)
+
+        If Layout IsNot Nothing AndAlso Layout.Ordem <> 0 Then Me.Controlador.Ordem_Configuracao_Email_Layout = Layout.Ordem
+
+        If Not Me.Controlador.Envio_Pendente Then
+            Me.Combo_Config_Layout.Focus()
+            Return
+        End If
+
+        Dim Erro As String = Await Me.Controlador.Enviar_Email(Layout)
+
+        S9_Funcoes.Dialogo.Exibir(Me.Tela_Pai.Grid_Raiz, Me.Tela_Em_Si, "Atenção", If(Erro = "", "E-mail enviado.", Erro),,, False, , , , Me.B_Enviar)
+        If Erro = "" Then RaiseEvent Enviou_Email()
+
+    End Sub
+
+    ''' <summary>A server written in the server screen becomes the one the e-mail goes with.</summary>
+    Private Sub Grava_Servidor_Email(ByVal Servidor As S9_Classe_Dados.Configuracoes_Email)
+
+        If Servidor IsNot Nothing AndAlso Servidor.Ordem <> 0 Then Me.Controlador.Ordem_Configuracao_Email = Servidor.Ordem
+        Me.Combo_Config_Email.Focus()
+
+    End Sub
+
     Private Sub ShowLayoutCancelledDialog()
 
         S9_Funcoes.Dialogo.Exibir(Me.Tela_Pai.Grid_Raiz, Me.Tela_Em_Si, "Atenção", "Envio de e-mail cancelado.",,, False, , , , Me.B_Enviar)

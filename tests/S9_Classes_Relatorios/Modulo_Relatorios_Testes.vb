@@ -18,4 +18,16 @@ Public Class Modulo_Relatorios_Testes
         Assert.Equal({"Pedido    42", "PREGO   " & 2D.ToString("N2"), "ARAME   " & 1.5D.ToString("N2")}, Linhas)
     End Sub
 
+    <Fact>
+    Public Sub Ticket_Em_Pdf_Escreve_As_Linhas_Com_Acentos_Em_Courier()
+        Dim Pdf = Modulo_Relatorios.Pdf_Texto({"Saída nº 7 (à vista)", "  2 x PREGO"})
+        Dim Texto = Text.Encoding.GetEncoding(1252).GetString(Pdf)
+
+        Assert.StartsWith("%PDF-1.4", Texto)
+        Assert.Contains("/BaseFont /Courier /Encoding /WinAnsiEncoding", Texto)
+        Assert.Contains("(Saída nº 7 \(à vista\)) Tj T*" & vbLf & "(  2 x PREGO) Tj T*", Texto)
+        Dim Xref = CInt(Texto.Substring(Texto.LastIndexOf("startxref") + 10).Split({vbLf}, StringSplitOptions.None)(0))
+        Assert.Equal("xref", Texto.Substring(Xref, 4))
+    End Sub
+
 End Class

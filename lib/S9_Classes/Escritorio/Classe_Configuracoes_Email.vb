@@ -198,10 +198,16 @@ Public Class Classe_Configuracoes_Email
 
     ''' <summary>Sends the plain text to each address, with the document (XML text) attached under its file name.</summary>
     Public Shared Sub Enviar_Com_Xml(Config As Configuracoes_Email, Destinos As IEnumerable(Of String), Assunto As String, Texto As String, Xml As String, Nome_Arquivo As String)
+        Enviar_Texto(Config, Destinos, Assunto, Texto, Encoding.UTF8.GetBytes(Xml), Nome_Arquivo, "application/xml")
+    End Sub
+
+    ''' <summary>Sends the plain text to each address, with the file (when given) attached under its name and content type.</summary>
+    Public Shared Sub Enviar_Texto(Config As Configuracoes_Email, Destinos As IEnumerable(Of String), Assunto As String, Texto As String,
+                                   Optional Anexo As Byte() = Nothing, Optional Nome_Arquivo As String = "", Optional Tipo_Conteudo As String = "application/octet-stream")
         For Each Destino In Destinos
             Using Cliente = Cliente_Smtp(Config), Mensagem = Nova_Mensagem(Config, Destino, Assunto, Texto)
                 Mensagem.IsBodyHtml = False
-                Mensagem.Attachments.Add(New Attachment(New IO.MemoryStream(Encoding.UTF8.GetBytes(Xml)), Nome_Arquivo, "application/xml"))
+                If Anexo IsNot Nothing Then Mensagem.Attachments.Add(New Attachment(New IO.MemoryStream(Anexo), Nome_Arquivo, Tipo_Conteudo))
                 Cliente.Send(Mensagem)
             End Using
         Next

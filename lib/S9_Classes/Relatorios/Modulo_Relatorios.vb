@@ -7,7 +7,7 @@ Imports S9_Excecao.Excecoes.Validacao
 ''' Printing of a movement with a configurable print layout (Layout_Impressao_Campos): the layout's texts and database
 ''' fields set out by line and column, its repeating line once per item of the movement; for a booklet
 ''' (Tipo_Movimento_Financeiro) one copy per account of the movement of the kind asked. Images, borders and boxes have
-''' no place in the text the printer gets and are left out.
+''' no place in the text the printer gets and are left out. The same text makes the ticket's PDF (Pdf_Texto).
 ''' </summary>
 Public Module Modulo_Relatorios
 
@@ -20,8 +20,20 @@ Public Module Modulo_Relatorios
     Public Sub Imprimir_Relatorio_Paginado_v2(Tipo As Tipos_Relatorio, Impressora As Object, Tipo_Relatorio As String, Ordem_Layout As Integer,
                                               Visualizar As Boolean, Paginado As Boolean, Optional Destino As Object = Nothing,
                                               Optional Usar_Destino As Boolean = False, Optional Ordem_Movimento As Integer = 0)
-        If Ordem_Movimento = 0 Then Throw New Lista_Esta_Vazia("Movimento", "Não há movimento para imprimir.")
         Dim Nome_Impressora = If(TypeOf Destino Is String AndAlso CStr(Destino) <> "", CStr(Destino), If(TypeOf Impressora Is String, CStr(Impressora), Nothing))
+        Dim Linhas = Texto_Movimento(Ordem_Layout, Ordem_Movimento, If(Tipo = Tipos_Relatorio.Tipo_Movimento_Financeiro, If(Tipo_Relatorio, ""), Nothing))
+        Dim Modelo As New Modelo_Relatorio("")
+        Modelo.Coluna("Texto", "")
+        Relatorio.Abrir(Linhas.Select(Function(L) New With {.Texto = L}).ToList(), Modelo, Not Visualizar, Impressora:=Nome_Impressora)
+    End Sub
+
+    ''' <summary>
+    ''' The lines of the movement Ordem_Movimento in the layout Ordem_Layout, as they are printed; with Contas_Do_Tipo
+    ''' (a kind of account, "" for all) one copy per account of the movement of that kind, as a booklet. Lista_Esta_Vazia
+    ''' when there is nothing to print.
+    ''' </summary>
+    Public Function Texto_Movimento(Ordem_Layout As Integer, Ordem_Movimento As Integer, Optional Contas_Do_Tipo As String = Nothing) As List(Of String)
+        If Ordem_Movimento = 0 Then Throw New Lista_Esta_Vazia("Movimento", "Não há movimento para imprimir.")
         Dim Linhas As New List(Of String)
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Campos = Contexto.Set(Of Layout_Impressao_Campos)().AsNoTracking().Where(Function(C) C.Ordem_Layout_Impressao = Ordem_Layout).ToList()
@@ -31,10 +43,10 @@ Public Module Modulo_Relatorios
             Dim Itens = Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking().Where(Function(I) I.Ordem_Movimento = Ordem_Movimento AndAlso Not I.Linha_Excluida).ToList()
             Dim Ordem_Cli_For = Movimento.Ordem_Cli_For
             Dim Cliente = Contexto.Set(Of Cli_For)().AsNoTracking().FirstOrDefault(Function(C) C.Ordem = Ordem_Cli_For)
-            If Tipo = Tipos_Relatorio.Tipo_Movimento_Financeiro Then
+            If Contas_Do_Tipo IsNot Nothing Then
                 Dim Acertos = Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Where(Function(F) F.Ordem_Movimento = Ordem_Movimento).Select(Function(F) F.Ordem)
                 Dim Contas = Contexto.Set(Of Financeiro_Contas)().AsNoTracking().
-                    Where(Function(C) Acertos.Contains(C.Ordem_Formas_Recebimento_Pagamento) AndAlso (Tipo_Relatorio = "" OrElse C.Tipo = Tipo_Relatorio)).
+                    Where(Function(C) Acertos.Contains(C.Ordem_Formas_Recebimento_Pagamento) AndAlso (Contas_Do_Tipo = "" OrElse C.Tipo = Contas_Do_Tipo)).
                     OrderBy(Function(C) C.Data_Vencimento).ToList()
                 If Contas.Count = 0 Then Throw New Lista_Esta_Vazia("Contas", "O movimento não tem contas deste tipo para imprimir.")
                 For Each Conta In Contas
@@ -45,10 +57,53 @@ Public Module Modulo_Relatorios
                 Linhas.AddRange(Montar_Texto(Campos, {Movimento, Cliente}, Itens))
             End If
         End Using
-        Dim Modelo As New Modelo_Relatorio("")
-        Modelo.Coluna("Texto", "")
-        Relatorio.Abrir(Linhas.Select(Function(L) New With {.Texto = L}).ToList(), Modelo, Not Visualizar, Impressora:=Nome_Impressora)
-    End Sub
+        Return Linhas
+    End Function
+
+    ''' <summary>
+    ''' A PDF of lines of text set out in columns (a ticket, as its layout writes it): A4 pages in the PDF's own
+    ''' Courier at 10 points, its Windows Latin encoding keeping the accented letters (any other character is written
+    ''' "?"), as many lines a page as fit.
+    ''' </summary>
+    Public Function Pdf_Texto(Linhas As IEnumerable(Of String)) As Byte()
+        Const Largura As Integer = 595, Altura As Integer = 842, Margem As Integer = 36, Entrelinha As Integer = 12
+        Dim Por_Pagina = (Altura - 2 * Margem) \ Entrelinha
+        Dim Todas = Linhas.Select(Function(L) If(L, "").Replace(vbCr, "").Replace(vbLf, "")).ToList()
+        Dim Qtde_Paginas = Math.Max(1, (Todas.Count + Por_Pagina - 1) \ Por_Pagina)
+        Dim Latin = Text.Encoding.GetEncoding(1252, Text.EncoderFallback.ReplacementFallback, Text.DecoderFallback.ReplacementFallback)
+        Dim Objetos As New List(Of String) From {
+            "<< /Type /Catalog /Pages 2 0 R >>",
+            "<< /Type /Pages /Count " & Qtde_Paginas & " /Kids [" & String.Join(" ", Enumerable.Range(0, Qtde_Paginas).Select(Function(P) (4 + 2 * P) & " 0 R")) & "] >>",
+            "<< /Type /Font /Subtype /Type1 /BaseFont /Courier /Encoding /WinAnsiEncoding >>"}
+        For Pagina = 0 To Qtde_Paginas - 1
+            Dim Conteudo As New Text.StringBuilder("BT /F1 10 Tf " & Entrelinha & " TL " & Margem & " " & (Altura - Margem - 10) & " Td")
+            For Each Linha In Todas.Skip(Pagina * Por_Pagina).Take(Por_Pagina)
+                Conteudo.Append(vbLf).Append("(").Append(Linha.Replace("\", "\\").Replace("(", "\(").Replace(")", "\)")).Append(") Tj T*")
+            Next
+            Conteudo.Append(vbLf).Append("ET")
+            Objetos.Add("<< /Type /Page /Parent 2 0 R /MediaBox [0 0 " & Largura & " " & Altura & "] /Resources << /Font << /F1 3 0 R >> >> /Contents " & (5 + 2 * Pagina) & " 0 R >>")
+            Objetos.Add("<< /Length " & Latin.GetByteCount(Conteudo.ToString()) & " >>" & vbLf & "stream" & vbLf & Conteudo.ToString() & vbLf & "endstream")
+        Next
+        Using Saida As New IO.MemoryStream
+            Dim Escrever = Sub(Texto As String)
+                               Dim Bytes = Latin.GetBytes(Texto)
+                               Saida.Write(Bytes, 0, Bytes.Length)
+                           End Sub
+            Escrever("%PDF-1.4" & vbLf)
+            Dim Posicoes As New List(Of Long)
+            For I = 0 To Objetos.Count - 1
+                Posicoes.Add(Saida.Position)
+                Escrever((I + 1) & " 0 obj" & vbLf & Objetos(I) & vbLf & "endobj" & vbLf)
+            Next
+            Dim Inicio_Xref = Saida.Position
+            Escrever("xref" & vbLf & "0 " & (Objetos.Count + 1) & vbLf & "0000000000 65535 f " & vbLf)
+            For Each Posicao In Posicoes
+                Escrever(Posicao.ToString("0000000000") & " 00000 n " & vbLf)
+            Next
+            Escrever("trailer" & vbLf & "<< /Size " & (Objetos.Count + 1) & " /Root 1 0 R >>" & vbLf & "startxref" & vbLf & Inicio_Xref & vbLf & "%%EOF" & vbLf)
+            Return Saida.ToArray()
+        End Using
+    End Function
 
     ''' <summary>The value of a field: the first of the rows given that has it, formatted; "" when none has it.</summary>
     Public Function Valor_Campo(Registros As IEnumerable(Of Object), Campo As String) As String

@@ -140,6 +140,8 @@ Public Class Classe_Layout_Impressao
     Public ReadOnly Property Controlador_Campos As New S9Classe_Dados(Of Layout_Impressao_Campos)(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
     Public ReadOnly Property Controlador_Linhas_Variaveis As New S9Classe_Dados(Of Layout_Impressao_Linhas_Variaveis)(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
     Public ReadOnly Property Controlador_Linhas_Etiqueta As New Classe_Layout_Impressao_Linhas_Etiqueta
+    ''' <summary>The kinds of document the searches list (none ticked: every layout).</summary>
+    Public ReadOnly Property Controlador_Filtro As New Classe_Layout_Impressao_Filtro
 
     Private ReadOnly _Margens As New Dictionary(Of String, Decimal)
     Private _Revertendo As Boolean
@@ -361,13 +363,18 @@ Public Class Classe_Layout_Impressao
         MyBase.Apagar_Linha()
     End Sub
 
-    ''' <summary>The layouts whose name contains the text (all of them for an empty text), by name.</summary>
+    ''' <summary>The layouts of the kinds ticked in Controlador_Filtro whose name contains the text (all of them for an empty text), by name.</summary>
     Public Overloads Sub Pesquisar(Texto As String) Implements IClasse_Dados_Busca_Simples.Pesquisar
         Dim Procurado = If(Texto, "").Trim()
-        Executa_Pesquisa(Contexto_Lista.Set(Of Layout_Impressao)().
+        Executa_Pesquisa(Controlador_Filtro.Aplicar(Contexto_Lista.Set(Of Layout_Impressao)()).
                          Where(Function(L) Procurado = "" OrElse L.Nome.Contains(Procurado)).
                          OrderBy(Function(L) L.Nome), 1)
     End Sub
+
+    ''' <summary>The layouts of the kinds ticked in Controlador_Filtro, by name.</summary>
+    Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
+        Return Controlador_Filtro.Aplicar(Contexto_Pesquisa.Set(Of Layout_Impressao)()).OrderBy(Function(L) L.Nome)
+    End Function
 
 #End Region
 
