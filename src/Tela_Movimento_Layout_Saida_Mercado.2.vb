@@ -20,7 +20,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     Inherits JaltaRioControls.JaltaRioTela_Acoplavel
 
 
-    Public Sub Verificar_Necessidade_Tela_Inicio() Implements ITela_Pai_Menu_Fiscal.Verificar_Necessidade_Tela_Inicio
+    Public Sub Verificar_Necessidade_Tela_Inicio()
         'Implementar aqui uma regra de negócio que determina a mostragem de uma tela inicial ao usário.
         'Desta maneira cada tela modelo que não desejar uma tela inicial pode apenas não implementar a Interface ITela_Pai_Menu_Fiscal
 

@@ -23,7 +23,6 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
 #Region "Controles"
 
-    Friend WithEvents B_Trocar_Vendedor1 As JaltaRioButton
 
 #End Region
 

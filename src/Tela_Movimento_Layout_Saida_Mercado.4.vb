@@ -22,13 +22,6 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
 #Region "Membros"
 
-    Friend WithEvents Button_Troca_Operacao As JaltaRioControls.JaltaRioButton
-    Friend WithEvents TextBlockExibicao_Sequencia As JaltaRioControls.JaltaRioTextBlockExibicao
-    Friend WithEvents TextBox_Sequencia As JaltaRioControls.JaltaRioTextBox
-    Friend WithEvents Obs_Fiscais As Border
-    Friend WithEvents Informacao_NFSe As Border
-    Friend WithEvents Fechar_Dia As TextBlock
-    Friend WithEvents Grid_Host_Menu_Fiscal As Grid
 
 #End Region
 

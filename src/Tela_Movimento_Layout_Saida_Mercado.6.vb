@@ -632,7 +632,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     Public Sub Chamar_Enviar_NFe() Implements ITela_Movimento.Enviar_NFe
         B_NFe_MouseUp()
     End Sub
-    Public Sub B_NFe_MouseUp() Implements ITela_Pai_Menu_Fiscal.B_NFe_MouseUp
+    Public Sub B_NFe_MouseUp()
         If Controlador_Movimento.Linha.Ordem = 0 Then
             Exibir_Dialogo("Atenção", "Encontre ou grave uma " & Controlador_Movimento.Entrada_Saida & ".", Retorna_Objeto_Foco_Aba_Atual(), False, Nothing)
             Exit Sub

@@ -360,7 +360,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
                                        Where (F.Ordem_Funcionario = CType(S9_Ambiente.Ambiente.Usuario_Atual.Instancia, S9_Classe_Dados.Funcionarios).Ordem _
                                             AndAlso F.Ordem_Filial = CType(S9_Ambiente.Ambiente.Filial_Atual.Instancia, S9_Classe_Dados.Filiais).Ordem _
                                             AndAlso F.Ordem_Caixa = S9_Ambiente.Ambiente.Caixa_Atual.Ordem)
-                                       Select Permite_Alterar = F.Permite_Alterar
+                                       Select F
 
                         Dim Fil = Consulta.FirstOrDefault
 
@@ -437,13 +437,6 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     Public Sub Grava_Log_V2(Acao As Global.System.Enum, Texto As String, Optional Com_Entrada_Saida As Boolean = False, Optional Com_Sequencia As Boolean = False)
         If Controlador_Movimento IsNot Nothing Then Texto = Controlador_Movimento.Texto_Log(Texto, Com_Entrada_Saida, Com_Sequencia)
         S9_Classe_Dados.Util.Log.Log.EscreverAsync(S9_Classe_Dados.Util.Log.[Enum].Modulo.Movimento, S9_Classe_Dados.Util.Log.[Enum].Telas.Movimento_Saida, Acao, Texto)
-    End Sub
-
-    ''' <summary>
-    ''' Switches the screen to the offline base when the main one fails: the fiscal screen does it
-    ''' (it overrides this); this one keeps the main connection.
-    ''' </summary>
-    Protected Overridable Sub Verifica_Conexao_Base_Dados()
     End Sub
 
     ''' <summary>
