@@ -1,3 +1,4 @@
+Imports System.ComponentModel.DataAnnotations.Schema
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
@@ -114,6 +115,15 @@ Public Class Cli_For_Contatos
         Set(value As Short)
             SetProperty(_Ano_Aniv, value)
         End Set
+    End Property
+
+    ''' <summary>The contact as a list shows it: the name and, in angle brackets, the e-mail.</summary>
+    <NotMapped>
+    Public ReadOnly Property Contato As String
+        Get
+            Dim Endereco = If(Email, "").Trim()
+            Return (If(Nome, "").Trim() & If(Endereco = "", "", " <" & Endereco & ">")).Trim()
+        End Get
     End Property
 
 End Class
