@@ -11,6 +11,7 @@ Partial Public Class Tela_Movimento_Saida
     Implements S9_Classes.ITEF_Envio_Nota
 
 #Region "Campos"
+    Private Controle_Classes_Usuario_Atual As S9_Recursos.Controle_Classes
 #End Region
 
 #Region "Comportamento Tela Pai"
@@ -38,6 +39,16 @@ Partial Public Class Tela_Movimento_Saida
 
         Return _UC_Movimento_Recebimento_Pagamento
     End Function
+
+    ''' <summary>An employee with the right released the change of payment forms: it stays released for this screen.</summary>
+    Private Sub Senha_Valida_Liberar_Alteracao_Forma_Pagamento(Liberado As Boolean, Ordem_Funcionario As Integer)
+        If Not Liberado Then
+            Exibir_Dialogo("Atenção", "A alteração das formas de pagamento não foi liberada.", Retorna_Objeto_Foco_Aba_Atual())
+            Exit Sub
+        End If
+        Controlador_Movimento.Permissoes_Movimento.Liberar_Permissao("VENDAS_PODE_GRAVAR_FORMA_PAGTO")
+        Verificar_Permissao_Acesso_Formas_Pagamento()
+    End Sub
 
     Protected Overrides Function Instanciar_Tela_Busca(
         Controlador_Busca As S9_Classes.Classe_Movimento,

@@ -162,6 +162,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Mostrar_LupaProperty As DependencyProperty = DependencyProperty.Register("Mostrar_Lupa", GetType(Boolean), GetType(JaltaRioTextBox), New PropertyMetadata(False))
     Public Shared ReadOnly BuscaProperty As DependencyProperty = DependencyProperty.Register("Busca", GetType(Boolean), GetType(JaltaRioTextBox), New PropertyMetadata(False))
     Public Shared ReadOnly Buscas_SeguidasProperty As DependencyProperty = DependencyProperty.Register("Buscas_Seguidas", GetType(Boolean), GetType(JaltaRioTextBox), New PropertyMetadata(False))
+    Public Shared ReadOnly Busca_Ignora_EnterProperty As DependencyProperty = DependencyProperty.Register("Busca_Ignora_Enter", GetType(Boolean), GetType(JaltaRioTextBox), New PropertyMetadata(False))
 
     ''' <summary>Máscara do campo (ver Regras_Mascara).</summary>
     Public Property Mascara As String
@@ -200,6 +201,16 @@ Public Class JaltaRioTextBox
         End Get
         Set(value As Boolean)
             SetValue(Buscas_SeguidasProperty, value)
+        End Set
+    End Property
+
+    ''' <summary>O Enter confirma o texto digitado sem buscar: cancela a busca que a espera de 7 segundos faria.</summary>
+    Public Property Busca_Ignora_Enter As Boolean
+        Get
+            Return CBool(GetValue(Busca_Ignora_EnterProperty))
+        End Get
+        Set(value As Boolean)
+            SetValue(Busca_Ignora_EnterProperty, value)
         End Set
     End Property
 
@@ -252,6 +263,8 @@ Public Class JaltaRioTextBox
                     e.Handled = True
                     Pesquisar()
                 End If
+            Case Key.Enter
+                If Busca_Ignora_Enter Then _Relogio.Stop()
             Case Key.Up
                 If Not AcceptsReturn OrElse GetLineIndexFromCharacterIndex(CaretIndex) = 0 Then
                     Dim Args As New Seta_CimaEventArgs(Seta_CimaEvent, Me)

@@ -614,4 +614,52 @@ Public Class Classe_Funcionarios
     End Sub
 #End Region
 
+#Region "Liberação por senha"
+
+    ''' <summary>The password screen Validar_Alterar_Forma_Recebimento_Pagamento_Agrupado opens (Libera_Senha: an employee with the right gives his password).</summary>
+    Public Property Inicializar_Senha As S9_Funcoes.Tela = S9_Funcoes.Tela.Libera_Senha
+
+    ''' <summary>The end of a release by password: Liberado tells whether an employee with the right released it (Ordem_Funcionario: who).</summary>
+    Public Event Senha_Inicializada(Liberado As Boolean, Ordem_Funcionario As Integer)
+
+    ''' <summary>The permission of the sale screen that lets an employee change the payment forms of a movement.</summary>
+    Private Const Permissao_Alterar_Formas As String = "VENDAS_PODE_GRAVAR_FORMA_PAGTO"
+    Private Const Tela_Saidas As String = "Saidas"
+
+    ''' <summary>
+    ''' Releases the change of the payment forms (received together) of a movement: the current employee with the
+    ''' permission releases it at once; otherwise the password screen of Inicializar_Senha asks an active employee with
+    ''' the permission for his code or nickname and password. Senha_Inicializada tells the outcome (not released when
+    ''' cancelled, or the employee, his password or his permission do not match).
+    ''' </summary>
+    Public Sub Validar_Alterar_Forma_Recebimento_Pagamento_Agrupado()
+        Dim Ordem_Atual As Integer = If(Ambiente.Usuario_Atual.Instancia Is Nothing, 0, CInt(Ambiente.Usuario_Atual.Instancia.Ordem))
+        If Ordem_Atual <> 0 AndAlso New Permissoes(Tela_Saidas, Ordem_Atual, Permissao_Alterar_Formas).Valor_Boolean(Permissao_Alterar_Formas) Then
+            RaiseEvent Senha_Inicializada(True, Ordem_Atual)
+            Exit Sub
+        End If
+        Dim Identificacao As String = "", Senha As String = ""
+        If Inicializar_Senha <> S9_Funcoes.Tela.Libera_Senha OrElse
+           Not S9_Funcoes.Dialogo.Dialogo_Simples.Pedir_Funcionario_Senha("Informe um funcionário com permissão para alterar as formas de pagamento.", Identificacao, Senha) Then
+            RaiseEvent Senha_Inicializada(False, 0)
+            Exit Sub
+        End If
+        Dim Ordem = Ordem_Liberador(Identificacao, Senha)
+        RaiseEvent Senha_Inicializada(Ordem <> 0, Ordem)
+    End Sub
+
+    ''' <summary>The active employee of the code or nickname whose password it is and who has the permission to change payment forms (0: none).</summary>
+    Private Function Ordem_Liberador(Identificacao As String, Senha As String) As Integer
+        If String.IsNullOrEmpty(Identificacao) OrElse String.IsNullOrEmpty(Senha) Then Return 0
+        Dim Candidatos As List(Of Funcionarios)
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Candidatos = Contexto.Set(Of Funcionarios)().AsNoTracking().Where(Function(F) Not F.Inativo AndAlso (F.Codigo = Identificacao OrElse F.Apelido = Identificacao)).ToList()
+        End Using
+        Dim Liberador = Candidatos.FirstOrDefault(Function(F) Classe_Login.Senha_Confere(F.Senha, Senha) AndAlso
+                                                      New Permissoes(Tela_Saidas, F.Ordem, Permissao_Alterar_Formas).Valor_Boolean(Permissao_Alterar_Formas))
+        Return If(Liberador Is Nothing, 0, Liberador.Ordem)
+    End Function
+
+#End Region
+
 End Class

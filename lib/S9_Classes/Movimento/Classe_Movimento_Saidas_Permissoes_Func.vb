@@ -64,6 +64,11 @@ Public Class Classe_Movimento_Saidas_Permissoes_Func
         Return True
     End Function
 
+    ''' <summary>The permission ID stays released for this movement screen (another employee with it gave his password).</summary>
+    Public Sub Liberar_Permissao(ID As String)
+        If Not String.IsNullOrEmpty(ID) Then _Liberadas.Add(ID)
+    End Sub
+
     ''' <summary>
     ''' A function the settings protect with a password: free when they do not; otherwise an
     ''' employee who has the permission (the caller's name) must give his password.
