@@ -1301,7 +1301,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
         End If
 
         Dim Erros As Dictionary(Of Movimento_Item, Exception) = Nothing
-        Await Task.Run(Sub() Erros = Controlador_Movimento.Importar_Itens_Ordem_Servico(Tela_OS.Controlador_OS))
+        Await Task.Run(Sub() Erros = Controlador_Movimento_Tela_Saida.Importar_Itens_Ordem_Servico(Tela_OS.Controlador_OS))
         Grava_Log_V2(Acao_INTERMEDIARIO.Outras_Funcionalidades, "Importou Ordem de Serviço Número: " & Args.OS_Selecionada.Numero, False, True)
         If Erros IsNot Nothing AndAlso Erros.Count > 0 Then
             UC_Movimento_Erro_Item_Nao_Importado.Exibir(Erros, Tela_Raiz, Tela_Em_Si, "Itens não importados", Retorna_Objeto_Foco_Aba_Atual())
@@ -1502,6 +1502,124 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
         Dim Utilizado As Decimal = Classe_Financeiro_Contas_v2.Limite_Credito_Utilizado_Cli_For(Cli_For.Ordem)
         _Saldo_Disponivel = New UC_Cli_For_Saidas_Saldo_Disponivel(Utilizado, Cli_For.Limite_Credito - Utilizado)
         _Saldo_Disponivel.Mostrar(Me, Grid_Conteudo_Limite_Credito)
+    End Sub
+
+#End Region
+
+#Region "Ações da interface de movimento"
+
+    ' The movement screens' actions (ITela_Movimento) run the buttons of this layout that do the
+    ' same.
+    Public Sub Ticket() Implements ITela_Movimento.Ticket
+        B_Ticket_MouseUp()
+    End Sub
+
+    Public Sub Carne() Implements ITela_Movimento.Carne
+        B_Carne_Customizado_MouseUp()
+    End Sub
+
+    Public Sub Carne_Codigo_Barras() Implements ITela_Movimento.Carne_Codigo_Barras
+        B_Carne_Com_Codigo_Barras_MouseUp()
+    End Sub
+
+    Public Sub Fatura() Implements ITela_Movimento.Fatura
+        B_Imprimir_Faturas_MouseUp()
+    End Sub
+
+    Public Sub Folha_Despacho() Implements ITela_Movimento.Folha_Despacho
+        B_Folha_Despacho_MouseUP()
+    End Sub
+
+    Public Sub Enviar_Email() Implements ITela_Movimento.Enviar_Email
+        B_Email_MouseUp()
+    End Sub
+
+    Public Sub Enviar_Ticket_PDF_Email() Implements ITela_Movimento.Enviar_Ticket_PDF_Email
+        B_Ticket_PDF_Email_MouseUp()
+    End Sub
+
+    Public Sub Trocar_Operacao() Implements ITela_Movimento.Trocar_Operacao
+        Button_Troca_Operacao_Click()
+    End Sub
+
+    ''' <summary>Checks the stock of the sale's items before a note is sent (TEF).</summary>
+    Public Sub Verifica_Estoque_Movimento() Implements ITEF_Envio_Nota.Verifica_Estoque_Movimento
+        Me.Controlador_Movimento.Controlador_Itens.Validar_Estoque_Itens()
+    End Sub
+
+    ''' <summary>
+    ''' A dialog shown without its own closing action starts a new sale when closed, as on the
+    ''' other movement screens.
+    ''' </summary>
+    Private Sub Finalizou_Dialogo_Interno()
+        Novo(False)
+    End Sub
+
+    ''' <summary>
+    ''' The complete template of the movement search shows its results as cards in a wrap panel
+    ''' (the list is started when it has no source yet); any other template as a stacked list.
+    ''' </summary>
+    Private Sub Tela_Busca_Alterou_Template(Sender As Object, Nome_Template As String)
+        Dim Busca = TryCast(Sender, Tela_Busca_Simples(Of S9DbContext, Movimento, View_Movimento_Pesquisa, Classe_Movimento_Saida_Tela_Saida, Tela_Movimento_Saida))
+        If Busca Is Nothing Then Exit Sub
+        If Nome_Template = "Busca_Completa_Movimento" Then
+            Dim Painel = TryCast(Busca.FindResource("ItemsPanel_WrapPanel"), ItemsPanelTemplate)
+            If Painel IsNot Nothing Then Busca.ListBox_Busca.ItemsPanel = Painel
+            If Busca.ListBox_Busca.ItemsSource Is Nothing Then Busca.Controlador.Inicia_Lista_Editavel()
+            Busca.Usar_Wrap_Panel = True
+            If Busca.ListBox_Busca.ItemsSource IsNot Nothing Then System.Windows.Data.CollectionViewSource.GetDefaultView(Busca.ListBox_Busca.ItemsSource).Refresh()
+        Else
+            Dim Painel = TryCast(Busca.FindResource("ItemsPanel_Stack"), ItemsPanelTemplate)
+            If Painel IsNot Nothing Then Busca.ListBox_Busca.ItemsPanel = Painel
+        End If
+    End Sub
+
+    ''' <summary>The movement chosen in the search is opened on the screen.</summary>
+    Private Sub Tela_Busca_Terminou_Pesquisa(Cancelado As Boolean, Entidade_Selecionada As View_Movimento_Pesquisa)
+        If Cancelado OrElse Entidade_Selecionada Is Nothing Then Exit Sub
+        Try
+            Selecionar(Entidade_Selecionada.Ordem)
+        Catch ex As Exception
+            Exibir_Dialogo("Atenção", ex.Message, Retorna_Objeto_Foco_Aba_Atual(), True)
+        End Try
+    End Sub
+
+#End Region
+
+#Region "Apagar e desefetivar"
+
+    ''' <summary>
+    ''' The answer to the delete confirmation: "Sim" deletes the sale (its stock and financial
+    ''' effects stay, as the question warns), logs it and starts a new sale.
+    ''' </summary>
+    Private Sub OnDialogConcluded(Dialogo_Origem As Dialogo, e As Dialogo_Concluido_EventArgs)
+        RemoveHandler Dialogo_Origem.Dialogo_Concluido, AddressOf OnDialogConcluded
+        If e.Botao_Clicado <> "Sim" Then Exit Sub
+        Try
+            Dim Texto As String = "Ordem:" & Controlador_Movimento.Linha.Ordem & " Seq.:" & Controlador_Movimento.Linha.Sequencia &
+                " Valor:" & Controlador_Movimento.Linha.Preco_Total_Com_Desconto_Somado &
+                " Efetivado Estoque:" & If(Controlador_Movimento.Linha.Efetivado_Estoque.GetValueOrDefault(), "Sim", "Não") &
+                " Efetivado Financeiro:" & If(String.Equals(Controlador_Movimento.Linha.Efetivado_Financeiro, "True", StringComparison.OrdinalIgnoreCase), "Sim", "Não")
+            Controlador_Movimento.Apagar_Linha()
+            Grava_Log_V2(S9_Classe_Dados.Util.Log.Enum.Acao_BASICO.Apagar, Texto)
+            Controlador_Movimento.Nova_Linha()
+            Novo(False)
+        Catch ex As Exception
+            Exibir_Dialogo("Atenção", ex.Message, Retorna_Objeto_Foco_Aba_Atual(), True, AddressOf Retorna_Foco_Aba_Atual)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Undoes the sale's effect on stock after the user confirms (the sale controller asks);
+    ''' True when the sale's stock is no longer effected.
+    ''' </summary>
+    Private Async Function Funcoes_Desefetivar() As Task(Of Boolean)
+        Await Controlador_Movimento_Tela_Saida.Desefetivar_Movimento(True)
+        Return Not Controlador_Movimento.Linha.Efetivado_Estoque.GetValueOrDefault()
+    End Function
+
+    Private Sub Retorna_Foco_Aba_Atual()
+        Retorna_Objeto_Foco_Aba_Atual()?.Focus()
     End Sub
 
 #End Region

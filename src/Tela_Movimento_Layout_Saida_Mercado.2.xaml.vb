@@ -559,7 +559,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
             Operacao = DB.Set(Of Operacoes)().FirstOrDefault(Function(O) O.Ordem = Ordem_Nova_Operacao)
         End Using
         Dim Gera_Log = Controlador_Movimento.Linha.Efetivado_Financeiro
-        Dim Status As IdealStatus = Await Controlador_Movimento.Efetua_Copia_Saida(Operacao, Orcamento, Apagar_Orcamento)
+        Dim Status As JaltaRio_Funcoes.JaltaRioStatus = Await Controlador_Movimento_Tela_Saida.Efetua_Copia_Saida(Operacao, Orcamento, Apagar_Orcamento)
         If Status IsNot Nothing Then
             Exibir_Dialogo("Atenção", Status.Mensagem, Retorna_Objeto_Foco_Aba_Atual())
             Exit Function

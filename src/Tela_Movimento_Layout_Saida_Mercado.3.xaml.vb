@@ -54,7 +54,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
         Dialogo.Exibir(Container_Raiz_Dialogo, Container_Em_Si_Dialogo, Titulo, Mensagem, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, , Retorno_Foco, Callback_Dialogo, , , Dialogo_Erro, True)
     End Sub
 
-    Public Function Retorna_Objeto_Foco_Aba_Atual() As Control Implements ITela_Nota_Fiscal_Eletronica.Retorna_Objeto_Foco_Aba_Atual
+    Public Function Retorna_Objeto_Foco_Aba_Atual() As Control
         Dim Objeto_Retorno_Foco As Control = Nothing
 
         '   Caso seja on do, descarto os argumentos pois prevelace a Tela Filha Movimento (Ex-USC_MOVIMENTO)

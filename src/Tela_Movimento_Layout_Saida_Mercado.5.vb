@@ -179,7 +179,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     ''' <summary>
     ''' Printing ends the same way as the NFC-e and SAT sends, by calling ConcluirEnvioNota.
     ''' </summary>
-    Async Function Imprimir_Comprovante(Comprovante As String) As System.Threading.Tasks.Task
+    Async Function Imprimir_Comprovante(Comprovante As String) As System.Threading.Tasks.Task Implements ITEF_Envio_Nota.Imprimir_Comprovante
         'é chamada pelo envio na tela pai
         Await Controlador_Movimento.Imprimir_Comprovante(Comprovante)
         Await ConcluirEnvioNota(Enumerador.TipoDocSaida.PEDIDO_VENDA_MERCADO)
@@ -319,7 +319,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
             End If
 
 
-            Dim Linha_Item As Movimento_Item = Me.Controlador_Movimento.Linha.Itens.FirstOrDefault
+            Dim Linha_Item As Movimento_Item = Me.Controlador_Movimento.Controlador_Itens.Lista.FirstOrDefault
 
             If Linha_Item IsNot Nothing Then
 
@@ -327,7 +327,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
                 ' editing only if un-posting cleared both flags. A sale with no items skips this
                 ' step and the message.
                 Editar_Prod_Serv(Linha_Item)
-                Me.Exibir_Dialogo("Atenção", "Não é possível editar o cabeçalho do movimento enquanto o estoque estiver efetivado. Após a desefetivação, edite o cabeçalho do movimento.", Me.B_Desefetivar_Movimento)
+                Me.Exibir_Dialogo("Atenção", "Não é possível editar o cabeçalho do movimento enquanto o estoque estiver efetivado. Após a desefetivação, edite o cabeçalho do movimento.", Me.Desefetivar_Movimento)
 
             End If
 

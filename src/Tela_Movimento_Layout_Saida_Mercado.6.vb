@@ -382,10 +382,10 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
                                    True,
                                    False)
 
-        AddHandler Dialogo_Confirmacao.Dialogo_Concluido, Sub(retorno As String)
+        AddHandler Dialogo_Confirmacao.Dialogo_Concluido, Sub(Dialogo_Origem As Dialogo, Resposta As Dialogo_Concluido_EventArgs)
                                                               ' Any reply other than "Sim", including closing the
                                                               ' dialog, imports nothing.
-                                                              If retorno = "Sim" Then
+                                                              If Resposta.Botao_Clicado = "Sim" Then
                                                                   Importar_Itens()
                                                               End If
                                                           End Sub
