@@ -84,12 +84,27 @@ Public Class Classe_Movimento_Envio_Email_NFe
     ''' <summary>The addresses the e-mail goes to.</summary>
     Public ReadOnly Property Lista_Emails As New ObservableCollection(Of String)
 
+    ''' <summary>The addresses as the screen shows and the user types them, one a line (";" and "," also part them).</summary>
+    Public Property Emails As String
+        Get
+            Return String.Join(vbCrLf, Lista_Emails)
+        End Get
+        Set(value As String)
+            Lista_Emails.Clear()
+            For Each Email In Classe_Movimento_Envio_Email.Separar_Emails(value)
+                Lista_Emails.Add(Email)
+            Next
+            Envia_Propriedade_Alterada("Emails")
+        End Set
+    End Property
+
     ''' <summary>Adds the contacts' e-mails (those not yet there) to the addresses of the e-mail.</summary>
     Public Sub Adiciona_Itens(Contatos As IEnumerable(Of Cli_For_Contatos))
         For Each Contato In Contatos
             Dim Email = If(Contato.Email, "").Trim()
             If Email <> "" AndAlso Not Lista_Emails.Contains(Email, StringComparer.OrdinalIgnoreCase) Then Lista_Emails.Add(Email)
         Next
+        Envia_Propriedade_Alterada("Emails")
     End Sub
 
     ''' <summary>Starts the e-mail again: the default settings and layout, and the customer's contacts' e-mails as its addresses.</summary>
@@ -99,6 +114,7 @@ Public Class Classe_Movimento_Envio_Email_NFe
         _Lista_Contatos_Cli_For = Nothing
         Lista_Emails.Clear()
         If _Controlador_NFe.Item_Selecionado IsNot Nothing Then Adiciona_Itens(Lista_Contatos_Cli_For)
+        Envia_Propriedade_Alterada("Emails")
     End Sub
 
 End Class
