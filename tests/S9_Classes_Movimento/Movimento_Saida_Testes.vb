@@ -15,6 +15,17 @@ Public Class Movimento_Saida_Testes
     End Sub
 
     <Fact>
+    Public Sub Parcelas_Respeitam_O_Limite_E_O_Valor_Minimo()
+        Dim Movimento As New Classe_Movimento_Saida_Tela_Saida(True)
+        Dim Mensagem As String = Nothing
+        Assert.True(Movimento.Valida_Limite_Parcelas(3, 3, 300D, 100D, Mensagem))
+        Assert.False(Movimento.Valida_Limite_Parcelas(4, 3, 300D, 0D, Mensagem))
+        Assert.Contains("3", Mensagem)
+        Assert.False(Movimento.Valida_Limite_Parcelas(3, 0, 290D, 100D, Mensagem))
+        Assert.True(Movimento.Valida_Limite_Parcelas(12, 0, 100D, 0D, Mensagem))
+    End Sub
+
+    <Fact>
     Public Sub Importar_Itens_Copia_Os_Validos_E_Devolve_Os_Recusados()
         Dim Bom As New Movimento_Item_Saida With {.Quantidade = 2D, .Preco_Unitario = 10D}
         Bom.Linha_Banco_Dados.Codigo = "A1"

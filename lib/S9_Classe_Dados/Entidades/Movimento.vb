@@ -327,12 +327,12 @@ Public Class Movimento
         End Set
     End Property
 
-    Private _Especie_ID As String
-    Public Property Especie_ID As String
+    Private _Especie_ID As Guid?
+    Public Property Especie_ID As Guid?
         Get
             Return _Especie_ID
         End Get
-        Set(value As String)
+        Set(value As Guid?)
             SetProperty(_Especie_ID, value)
         End Set
     End Property

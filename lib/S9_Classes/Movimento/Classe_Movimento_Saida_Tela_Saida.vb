@@ -337,6 +337,54 @@ Public Class Classe_Movimento_Saida_Tela_Saida
                                                                          "Observacao", "Observacao_Fiscal", "Modelo_Nota", "Indicador_Presencial", "Natureza_Movimento", "Finalidade"}
 #End Region
 
+#Region "Preço em outra tabela"
+    ''' <summary>The security context of this controller's work: its workflow is named by Identificador_WorkFlow.</summary>
+    Public ReadOnly _Seguranca As New Seguranca_WorkFlow
+
+    ''' <summary>
+    ''' The most installments a sale may be divided into: the sale screen's setting (PARCELAMENTO_QUANTIDADE_MAXIMA_PARCELAS,
+    ''' 0: no limit). No register holds limits per payment species or workflow, so those given select nothing.
+    ''' </summary>
+    Public Function Retorna_Limite_Parcelas(Especie_ID As Guid, Identificador_WorkFlow As Guid) As Integer
+        Return Configuracoes_Movimento.PARCELAMENTO_QUANTIDADE_MAXIMA_PARCELAS
+    End Function
+
+    ''' <summary>
+    ''' Whether a total may be divided into the installments given: not more than the limit (0: no limit) and, with a
+    ''' minimum value, no installment below it. Otherwise Mensagem says which rule failed.
+    ''' </summary>
+    Public Function Valida_Limite_Parcelas(Quantidade_Parcelas As Integer, Limite_Parcelas As Integer, Valor_Total As Decimal,
+                                           Valor_Minimo_Parcelas As Decimal, ByRef Mensagem As String) As Boolean
+        Mensagem = ""
+        If Quantidade_Parcelas <= 0 Then Return True
+        If Limite_Parcelas > 0 AndAlso Quantidade_Parcelas > Limite_Parcelas Then
+            Mensagem = "O limite de parcelas é de " & Limite_Parcelas & "."
+            Return False
+        End If
+        If Valor_Minimo_Parcelas > 0 AndAlso Valor_Total / Quantidade_Parcelas < Valor_Minimo_Parcelas Then
+            Mensagem = "O valor mínimo da parcela é de " & Valor_Minimo_Parcelas.ToString("N2") & "."
+            Return False
+        End If
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' The sale read becomes a new sale, not written yet, of the same operation with its customer, salespeople, price
+    ''' table, notes and items (as new items; those that no longer pass their validation stay out and are returned with why).
+    ''' </summary>
+    Public Function Nova_Linha_Itens() As Dictionary(Of Movimento_Item, Exception)
+        If Linha Is Nothing Then Return New Dictionary(Of Movimento_Item, Exception)
+        Dim Origem = Linha
+        Dim Itens = Controlador_Itens.Lista_Sem_Excluidos.ToList()
+        Dim Ordem_Operacao = If(Controlador_Operacoes.Linha Is Nothing, 0, Controlador_Operacoes.Linha.Ordem)
+        Nova_Linha()
+        JaltaRio_Funcoes.Objetos.Transfere_Dados(Origem, Linha, Nothing, Campos_Copiados_Saida, True)
+        If Ordem_Operacao <> 0 Then Controlador_Operacoes.Acha1_Movimento_Ordem(Ordem_Operacao)
+        Inicia_Cli_For(Origem.Ordem_Cli_For)
+        Return Importar_Itens(Itens, Nothing)
+    End Function
+#End Region
+
     Public Overrides ReadOnly Property Entrada_Saida_Enum As Tipos_Operacao
         Get
             Return Tipos_Operacao.Saida
