@@ -17,7 +17,7 @@ Partial Public Class ComponentLaunchScreen
     ''' Builds the screen around the given controller and returns whatever the screen yields once it
     ''' closes.
     ''' </summary>
-    Public Shared Async Function Exibir(Container_Raiz As Grid, Tela_Em_Si As Grid, Controlador As Movimento_Lancar_Componentes_Industria) As Task(Of Object)
+    Public Shared Async Function Exibir(Container_Raiz As Grid, Tela_Em_Si As Grid, Controlador As Classe_Movimento) As Task(Of Object)
         Dim Tela As New ComponentLaunchScreen(Container_Raiz, Tela_Em_Si, Controlador)
         Return Await Tela.Exibir(Container_Raiz, Tela_Em_Si)
     End Function

@@ -40,7 +40,7 @@ Public Class UC_Entradas_Configuracoes_Padroes
         Tela_Pai.Controlador_Configuracoes.Detalhe_Caixa.Selecionar(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Caixas - Busca", [Caixa_Busca], Nothing, Caixa_Busca.Text, Nothing, Nothing, Nothing, "", Nothing, Nothing, New Thickness(), Nothing)
     End Sub
     Private Sub Fornecedor_Busca_Clicou_Lupa(sender As Object, e As Clicou_LupaEventArgs) Handles Fornecedor_Busca.Clicou_Lupa
-        Dim Tela_Cli_For As New Tela_Cli_For
+        Dim Tela_Cli_For As New CustomerSupplierSearchFilterView
 
         ' The detail screen here only shows the chosen record, so saving and clearing are hidden.
         Tela_Cli_For.B_Gravar.Visibility = Visibility.Hidden

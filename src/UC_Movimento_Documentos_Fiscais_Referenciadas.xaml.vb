@@ -23,7 +23,6 @@ Imports S9_Classe_Dados.SQLs
 Imports JaltaRioControls
 Imports System.ComponentModel.DataAnnotations
 Imports S9_Classe_Dados.Classe_Integracao
-Imports System.Web.UI
 Imports S9_Classe_Dados.SQLs.SQL_Cli_For
 Imports System.Windows
 Imports System.Windows.Controls

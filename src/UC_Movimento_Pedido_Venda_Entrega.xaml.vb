@@ -46,7 +46,12 @@ Public Class UC_Movimento_Pedido_Venda_Entrega
     End Sub
 
     Private Async Sub Confirmar_Entrega()
-        Await Controlador.Confirmar_Saida()
+        Try
+            Dim Ordem_Novo_Movimento = Await Controlador.Confirmar_Saida()
+            S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(Me, 300, 0, True, Sub() RaiseEvent Concluiu_Entrega(Ordem_Novo_Movimento))
+        Catch Ex As Exception
+            Call Dialogo.Exibir(Me.Tela_Raiz_Pedido_Venda_Entrega, Me.Tela_Em_Si_Pedido_Venda_Entrega, "Atenção", Ex.Message,,, False,, ExtraPequeno,, Me.B_Confirmar,,, TextAlignment.Center,,, False)
+        End Try
     End Sub
 
 #End Region
@@ -158,7 +163,7 @@ Public Class UC_Movimento_Pedido_Venda_Entrega
             AddHandler Tela_Divisao_Item.Confirmou, Sub(Qtde_Dividir As Decimal)
                                                         Dim Ordem_Tela_Divisao As Integer
                                                         Try
-                                                            Ordem_Tela_Divisao = Controlador.Entrega_Parcial(CInt(Qtde_Dividir), Tela_Divisao_Item.Saldo_Disponivel)
+                                                            Ordem_Tela_Divisao = Controlador.Entrega_Parcial(CInt(Qtde_Dividir), Tela_Divisao_Item.Quantidade_Maxima)
 
                                                             S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(Tela_Divisao_Item, 300, 0, True, Sub() RaiseEvent Concluiu_Entrega(Ordem_Tela_Divisao))
                                                         Catch Ex As Exception

@@ -12,6 +12,12 @@ Public Class VerificarImpostosXml
         End Get
     End Property
 
+    Public ReadOnly Property ES_Tabela_Nota_Selecionada As ES_Tabela_Nota
+        Get
+            Return New ES_Tabela_Nota(Tela_Pai.Controlador_Movimento)
+        End Get
+    End Property
+
     Private _Item_Selecionado As Movimento_Item
     Public ReadOnly Property Item_Selecionado As Movimento_Item
         Get

@@ -100,7 +100,7 @@ Public Class UC_Movimento_Verificar_Impostos_XML_Outros
 
         ' The loop covers every item of the entry held by the grandparent screen, including the
         ' item shown here.
-        For Each _Movimento_Item_Todos In CType(Me.Tela_Pai.Tela_Pai.Tela_Em_Si.DataContext, S9_Classes.Movimento_Entrada).Movimento_Item_Entrada
+        For Each _Movimento_Item_Todos In CType(Me.Tela_Pai.Tela_Pai.Tela_Em_Si.DataContext, S9_Classes.Classe_Movimento_Entrada_Tela_Entrada).Movimento_Item_Entrada
 
             If _Movimento_Item_Todos.Detalhe_CFOP_Prod_NF.Valor_Chave IsNot CFOP_Escolhido Then
 
@@ -123,7 +123,7 @@ Public Class UC_Movimento_Verificar_Impostos_XML_Outros
         ' Only an explicit Sim continues. Any other answer leaves every item unchanged.
         If Await Me.Tela_Pai.Tela_Pai.Tela_Raiz.Dialogo(Me.Tela_Pai.Tela_Pai.Tela_Em_Si, "Confirme!", "Realmente deseja alterar TODOS os Itens de entrada com o CFOP " & Me.CFOP_Nome_Serv.Text & "?", S9_Com_Dialogo.Botoes_Dialogo.Sim_Nao) <> S9_Com_Dialogo.Botao_Dialogo_Escolhido.Sim Then Exit Sub
 
-        For Each _Movimento_Item_Todos In CType(Me.Tela_Pai.Tela_Pai.Tela_Em_Si.DataContext, S9_Classes.Movimento_Entrada).Movimento_Item_Entrada
+        For Each _Movimento_Item_Todos In CType(Me.Tela_Pai.Tela_Pai.Tela_Em_Si.DataContext, S9_Classes.Classe_Movimento_Entrada_Tela_Entrada).Movimento_Item_Entrada
 
             If _Movimento_Item_Todos.Detalhe_CFOP_Serv_NF.Valor_Chave IsNot CFOP_Escolhido Then
 

@@ -124,10 +124,8 @@ Public Class UC_Movimento_Verificar_Impostos_XML_PIS_COFINS
                 Dim Muda_Para_Partidas = Sub(Partidas As ICollection(Of S9_Classes.ES_Partidas))
 
                                              For Each p In Partidas
-                                                 ' This stores the CST's type, not the selected
-                                                 ' instance. Only CST_PIS is assigned, and the COFINS
-                                                 ' code stays as it was.
-                                                 p.Dados_PIS_COFINS.CST_PIS = Swap_CST_PIS.CST.GetType
+                                                 ' This stores the selected CST (the item keeps one code for PIS and COFINS).
+                                                 p.Dados_PIS_COFINS.CST_PIS = Swap_CST_PIS.CST
                                              Next
 
                                          End Sub

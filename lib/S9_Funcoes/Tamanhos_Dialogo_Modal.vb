@@ -92,4 +92,5 @@ Public Enum Tamanhos_Dialogo_Modal
     Tamano_Pequeno
     Um_Quarto
     Modal_Ajuste_Altura_Conteudo
+    ExtraPequeno
 End Enum

@@ -159,6 +159,19 @@ Public Class Detalhes_Sub_Tabela(Of T As Class, TAlvo)
                                               End Sub
     End Sub
 
+    ''' <summary>
+    ''' With Direto, makes the row of the code Valor (Campo_Chave) the chosen one without opening the search (the
+    ''' values are filled as when the code is typed); otherwise opens the search with Valor typed.
+    ''' </summary>
+    Public Sub Selecionar(Tela_Raiz As Panel, Tela_Em_Si As UIElement, titulo_form_de_busca As String, Retorno_Foco As UIElement, Direto As Boolean, Valor As Object)
+        If Not Direto Then
+            Selecionar(Tela_Raiz, Tela_Em_Si, titulo_form_de_busca, Retorno_Foco, controle_ref_tamanho:=Nothing, Texto_Busca_Inicial:=If(Valor Is Nothing, "", Valor.ToString()))
+            Exit Sub
+        End If
+        If Somente_Leitura Then Exit Sub
+        Valor_Chave = Valor
+    End Sub
+
     Private Shared Function E_Tambem(A As Linq.Expressions.Expression(Of Func(Of T, Boolean)), B As Linq.Expressions.Expression(Of Func(Of T, Boolean))) As Linq.Expressions.Expression(Of Func(Of T, Boolean))
         If A Is Nothing Then Return B
         If B Is Nothing Then Return A

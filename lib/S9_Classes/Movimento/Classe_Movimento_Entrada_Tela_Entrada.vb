@@ -258,6 +258,13 @@ Public Class Classe_Movimento_Entrada_Tela_Entrada
 #End Region
 
 #Region "Importações"
+    ''' <summary>The entry's items (deleted ones left out), as the tax check of the XML import goes through them.</summary>
+    Public ReadOnly Property Movimento_Item_Entrada As List(Of Movimento_Item_Entrada)
+        Get
+            Return Controlador_Itens.Lista_Sem_Excluidos.OfType(Of Movimento_Item_Entrada)().ToList()
+        End Get
+    End Property
+
     ''' <summary>
     ''' Brings in the items (not deleted) of another movement as they are, their prices kept (the settings of this
     ''' screen are not applied); Validar checks each as one typed, Copiar_Cli_For gives an entry with no supplier the
