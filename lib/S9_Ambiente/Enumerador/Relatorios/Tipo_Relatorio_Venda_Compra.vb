@@ -1,6 +1,7 @@
 Namespace Enumerador.Relatorios
 
     Public Enum Tipo_Relatorio_Venda_Compra
+        Vendas
         Series
     End Enum
 
