@@ -93,12 +93,12 @@ Partial Public Class BuscaCobrancaAgrupada
 
             '// Exibe a tela de espera da consulta.
             _Espera_Circular = New S9_Funcoes.Espera_Circular With {
-                .Mensagem = "Buscando informações...",
                 .StringFormat = ""
             }
+            _Espera_Circular.Mensagem.Text = "Buscando informações..."
 
             ' Awaited so the wait screen is visible before the query starts.
-            Await Exibir_Async(_Espera_Circular,
+            Await Exibir_TelaAsync(_Espera_Circular,
                                Tela_Raiz_Busca_Agrupada,
                                Tela_Em_Si_Agrupada,
                                True,
@@ -136,7 +136,7 @@ Partial Public Class BuscaCobrancaAgrupada
                                     Nothing,
                                     Nothing,
                                     "",
-                                    TextAlignment.Center,
+                                    System.Windows.TextAlignment.Center,
                                     False,
                                     True,
                                     False)
@@ -169,7 +169,7 @@ Partial Public Class BuscaCobrancaAgrupada
                    B_Buscar_Cobranca,
                    Nothing,
                    "",
-                   TextAlignment.Center,
+                   System.Windows.TextAlignment.Center,
                    False,
                    True,
                    False)
@@ -195,6 +195,27 @@ Partial Public Class BuscaCobrancaAgrupada
                      False,
                      Nothing)
 
+    End Sub
+
+    ''' <summary>
+    ''' Opens the collection screen on the accounts of the customer of the group chosen: the accounts are read behind
+    ''' the wait screen, the collection screen is shown, and its first account is selected once the wait screen hides.
+    ''' </summary>
+    Private Async Sub Abrir_Passo()
+        Dim Grupo = TryCast(Lista_Agrupada.SelectedItem, Classe_Financeiro_Cobranca_Busca_Agrupada_v2.Cobranca_Agrupada)
+        If Grupo Is Nothing Then Exit Sub
+        _Espera_Circular = New S9_Funcoes.Espera_Circular
+        Try
+            Await Exibir_TelaAsync(_Espera_Circular, Tela_Raiz_Busca_Agrupada, Tela_Em_Si_Agrupada, True, 150, 150)
+            Tela_Cobranca.Controlador.Ordem_Cli_For = Grupo.Ordem_Cli_For
+            Await Tela_Cobranca.Controlador.Pesquisar_Contas_Em_Cobranca()
+            Exibir_Tela(Tela_Cobranca, Tela_Raiz_Busca_Agrupada, Tela_Em_Si_Agrupada, True, 300, 0, True, Nothing, Nothing, True, Nothing)
+            OcultarEsperaCircular()
+        Catch ex As Exception
+            Ocultar_Tela(_Espera_Circular, 300, 0, True,
+                         Sub() Exibir(Tela_Raiz_Busca_Agrupada, Tela_Em_Si_Agrupada, "Atenção", ex.Message, Nothing, Nothing, False, "",
+                                      Tamanhos_Dialogo_Modal.Media, Nothing, B_Confirmar, Nothing, "", System.Windows.TextAlignment.Center, False, True, False))
+        End Try
     End Sub
 
     ''' <summary>
@@ -590,7 +611,7 @@ Partial Public Class BuscaCobrancaAgrupada
                    B_Buscar_Cobranca,
                    Nothing,
                    "",
-                   TextAlignment.Center,
+                   System.Windows.TextAlignment.Center,
                    False,
                    True,
                    False)

@@ -31,7 +31,7 @@ Public Class UC_Passo_Carta
 #End Region
 
 
-    Sub New(Tela_Cobranca As Tela_Cobranca_Manutencao, Formal As Boolean)
+    Sub New(Tela_Cobranca As Tela_Cobranca_Manutencao, Optional Formal As Boolean = False)
         MyBase.New()
         InitializeComponent()
         _Tela_Pai = Tela_Cobranca

@@ -15,7 +15,7 @@ Partial Public Class UC_Passo_Email
         Try
             Await Controlador.Enviar_Email
 
-            Await Recarregar_Contas()
+            Await _Tela_Pai.Controlador.Pesquisar_Contas_Em_Cobranca()
 
             Modulo_Animacoes.Ocultar_Tela(Tela_Espera)
 

@@ -340,7 +340,7 @@ Public Class UC_Passo_Email
         Dim CemvcContatos As New UC_Movimento_Enviar_Email_Varios_Contatos_Adicionar_Contato(_Tela_Pai.Tela_Raiz, _
                                                                                              Tela_Em_Si, _
                                                                                              Controlador.Lista_Contatos_Cli_For, _
-                                                                                             nome)
+                                                                                             nome, Ambiente.Estilo_Borda_Fundo_Modulos.Financeiro)
 
         ' Focus moves to the contact screen's confirm button once it is shown.
         Exibir_Tela(CemvcContatos, _

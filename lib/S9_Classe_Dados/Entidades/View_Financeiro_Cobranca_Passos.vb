@@ -126,4 +126,81 @@ Public Class View_Financeiro_Cobranca_Passos
         End Set
     End Property
 
+    Private _Tipo_Passo_Cobranca As String
+    ''' <summary>The kind of step (code of Passos_Cobranca, as Grupos_Passos_Cobranca_Itens.Tipo_Passo).</summary>
+    Public Property Tipo_Passo_Cobranca As String
+        Get
+            Return _Tipo_Passo_Cobranca
+        End Get
+        Set(value As String)
+            SetProperty(_Tipo_Passo_Cobranca, value)
+        End Set
+    End Property
+
+    Private _Ordem_Grupo_Item As Integer
+    ''' <summary>The step of the group (Grupos_Passos_Cobranca_Itens) this row is.</summary>
+    Public Property Ordem_Grupo_Item As Integer
+        Get
+            Return _Ordem_Grupo_Item
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Grupo_Item, value)
+        End Set
+    End Property
+
+    Private _Data_Prevista As Date?
+    ''' <summary>When the step is due.</summary>
+    Public Property Data_Prevista As Date?
+        Get
+            Return _Data_Prevista
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data_Prevista, value)
+        End Set
+    End Property
+
+    Private _Concluido As Boolean
+    ''' <summary>The step was taken (or skipped, or the collection suspended).</summary>
+    Public Property Concluido As Boolean
+        Get
+            Return _Concluido
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Concluido, value)
+        End Set
+    End Property
+
+    Private _Data_Conclusao As Date?
+    ''' <summary>When the step was taken.</summary>
+    Public Property Data_Conclusao As Date?
+        Get
+            Return _Data_Conclusao
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data_Conclusao, value)
+        End Set
+    End Property
+
+    Private _Historico As String
+    ''' <summary>What was done or agreed on the step.</summary>
+    Public Property Historico As String
+        Get
+            Return _Historico
+        End Get
+        Set(value As String)
+            SetProperty(_Historico, value)
+        End Set
+    End Property
+
+    Private _Ordem_Responsavel As Integer
+    ''' <summary>The employee in charge of the collection of the account.</summary>
+    Public Property Ordem_Responsavel As Integer
+        Get
+            Return _Ordem_Responsavel
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Responsavel, value)
+        End Set
+    End Property
+
 End Class

@@ -5,7 +5,7 @@ Namespace Excecoes.Validacao
     ''' when the thrower has it, travels in Controle (also read as Parent and Controle_TextBox).
     ''' </summary>
     Public Class Campo_Incorreto
-        Inherits Exception
+        Inherits ValidacaoException
 
         Public ReadOnly Property Nome_Campo As String
 

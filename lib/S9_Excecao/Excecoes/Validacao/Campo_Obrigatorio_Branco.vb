@@ -5,7 +5,7 @@ Namespace Excecoes.Validacao
     ''' to mark by it); the control itself, when the thrower has it, travels in Control.
     ''' </summary>
     Public Class Campo_Obrigatorio_Branco
-        Inherits Exception
+        Inherits ValidacaoException
 
         Public ReadOnly Property Nome_Campo As String
 
