@@ -190,6 +190,11 @@ Public Class Classe_Configuracoes_Email
         Return Mensagem
     End Function
 
+    ''' <summary>Every server settings registered, by name (for a sending screen's list).</summary>
+    Public Shared Function Configuracoes_Por_Nome(Contexto As S9DbContext) As List(Of Configuracoes_Email)
+        Return Contexto.Set(Of Configuracoes_Email)().AsNoTracking().OrderBy(Function(C) C.Configuracao).ToList()
+    End Function
+
     ''' <summary>The server settings of that key, or (0) the first ones registered; Nothing when there are none.</summary>
     Public Shared Function Configuracao_Ou_Primeira(Contexto As S9DbContext, Ordem As Integer) As Configuracoes_Email
         If Ordem <> 0 Then Return Contexto.Set(Of Configuracoes_Email)().AsNoTracking().FirstOrDefault(Function(C) C.Ordem = Ordem)

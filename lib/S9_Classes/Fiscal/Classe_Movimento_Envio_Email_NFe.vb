@@ -42,8 +42,21 @@ Public Class Classe_Movimento_Envio_Email_NFe
         End Get
     End Property
 
+    Private _Ordem_Configuracao_Email As Integer
     ''' <summary>The e-mail server settings the note goes with (0: the first there is).</summary>
     Public Property Ordem_Configuracao_Email As Integer
+        Get
+            Return _Ordem_Configuracao_Email
+        End Get
+        Set(value As Integer)
+            _Ordem_Configuracao_Email = value
+            If value <> 0 AndAlso _Lista_Configuracoes_Email IsNot Nothing AndAlso Not _Lista_Configuracoes_Email.Any(Function(L) L.Ordem = value) Then
+                _Lista_Configuracoes_Email = Nothing
+                Envia_Propriedade_Alterada("Lista_Configuracoes_Email")
+            End If
+            Envia_Propriedade_Alterada("Ordem_Configuracao_Email")
+        End Set
+    End Property
 
     ''' <summary>The layout of the e-mail (0: the default e-mail layout).</summary>
     Public Property Ordem_Configuracao_Email_Layout As Integer
@@ -52,6 +65,10 @@ Public Class Classe_Movimento_Envio_Email_NFe
         End Get
         Set(value As Integer)
             _Ordem_Configuracao_Email_Layout = value
+            If value <> 0 AndAlso _Lista_Layouts_Email IsNot Nothing AndAlso Not _Lista_Layouts_Email.Any(Function(L) L.Ordem = value) Then
+                _Lista_Layouts_Email = Nothing
+                Envia_Propriedade_Alterada("Lista_Layouts_Email")
+            End If
             Envia_Propriedade_Alterada("Ordem_Configuracao_Email_Layout")
             Envia_Propriedade_Alterada("Configuracao_Email_Layout")
         End Set
@@ -63,6 +80,32 @@ Public Class Classe_Movimento_Envio_Email_NFe
             Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
                 Return Classe_Configuracoes_Email_Layout.Layout_Ou_Padrao(Contexto, Ordem_Configuracao_Email_Layout, Enumerador.Tipo_Tela_Email.EMAIL)
             End Using
+        End Get
+    End Property
+
+    Private _Lista_Configuracoes_Email As List(Of Configuracoes_Email)
+    ''' <summary>The server settings registered, by name, as the panel's list offers them (read again when one is added).</summary>
+    Public ReadOnly Property Lista_Configuracoes_Email As List(Of Configuracoes_Email)
+        Get
+            If _Lista_Configuracoes_Email Is Nothing Then
+                Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+                    _Lista_Configuracoes_Email = Classe_Configuracoes_Email.Configuracoes_Por_Nome(Contexto)
+                End Using
+            End If
+            Return _Lista_Configuracoes_Email
+        End Get
+    End Property
+
+    Private _Lista_Layouts_Email As List(Of Configuracoes_Email_Layout)
+    ''' <summary>The layouts of the e-mail's kind, by name, as the panel's list offers them (read again when one is added).</summary>
+    Public ReadOnly Property Lista_Layouts_Email As List(Of Configuracoes_Email_Layout)
+        Get
+            If _Lista_Layouts_Email Is Nothing Then
+                Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+                    _Lista_Layouts_Email = Classe_Configuracoes_Email_Layout.Layouts_Do_Tipo(Contexto, Enumerador.Tipo_Tela_Email.EMAIL)
+                End Using
+            End If
+            Return _Lista_Layouts_Email
         End Get
     End Property
 

@@ -81,7 +81,7 @@ Public Class Classe_Movimento_Envio_Email
         Get
             If _Lista_Configuracoes_Email Is Nothing Then
                 Using Contexto = Conectar()
-                    _Lista_Configuracoes_Email = Contexto.Set(Of Configuracoes_Email)().AsNoTracking().OrderBy(Function(C) C.Configuracao).ToList()
+                    _Lista_Configuracoes_Email = Classe_Configuracoes_Email.Configuracoes_Por_Nome(Contexto)
                 End Using
             End If
             Return _Lista_Configuracoes_Email
@@ -92,9 +92,8 @@ Public Class Classe_Movimento_Envio_Email
     Public ReadOnly Property Lista_Layouts_Email As List(Of Configuracoes_Email_Layout)
         Get
             If _Lista_Layouts_Email Is Nothing Then
-                Dim Codigo = Classe_Configuracoes_Email_Layout.Codigo_Tipo(Tipo)
                 Using Contexto = Conectar()
-                    _Lista_Layouts_Email = Contexto.Set(Of Configuracoes_Email_Layout)().AsNoTracking().Where(Function(L) L.Codigo_Configuracao = Codigo).OrderBy(Function(L) L.Nome_Configuracao).ToList()
+                    _Lista_Layouts_Email = Classe_Configuracoes_Email_Layout.Layouts_Do_Tipo(Contexto, Tipo)
                 End Using
             End If
             Return _Lista_Layouts_Email
@@ -108,7 +107,7 @@ Public Class Classe_Movimento_Envio_Email
         End Get
         Set(value As Integer)
             _Ordem_Configuracao_Email = value
-            If value <> 0 AndAlso Not Lista_Configuracoes_Email.Any(Function(C) C.Ordem = value) Then
+            If value <> 0 AndAlso _Lista_Configuracoes_Email IsNot Nothing AndAlso Not _Lista_Configuracoes_Email.Any(Function(C) C.Ordem = value) Then
                 _Lista_Configuracoes_Email = Nothing
                 Envia_Propriedade_Alterada("Lista_Configuracoes_Email")
             End If
@@ -134,7 +133,7 @@ Public Class Classe_Movimento_Envio_Email
         End Get
         Set(value As Integer)
             _Ordem_Configuracao_Email_Layout = value
-            If value <> 0 AndAlso Not Lista_Layouts_Email.Any(Function(L) L.Ordem = value) Then
+            If value <> 0 AndAlso _Lista_Layouts_Email IsNot Nothing AndAlso Not _Lista_Layouts_Email.Any(Function(L) L.Ordem = value) Then
                 _Lista_Layouts_Email = Nothing
                 Envia_Propriedade_Alterada("Lista_Layouts_Email")
             End If
