@@ -1624,4 +1624,116 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
 #End Region
 
+#Region "Boletos"
+
+    ''' <summary>
+    ''' Generates, on another thread, the slips of the sale's accounts Contas (their Ordem) with the
+    ''' demonstrative text Texto. The callbacks run on the screen's thread: Callback_Progresso with
+    ''' the slips made, those still queued and the total; Callback_Erro with the problems found;
+    ''' Callback_Sucesso with the generator once some slip was made.
+    ''' </summary>
+    Private Sub Abrir_Boletos(Contas As List(Of Integer), Callback_Sucesso As Action(Of Classe_Gera_Boletos), Callback_Erro As Action(Of List(Of String)),
+                              Callback_Progresso As Action(Of Integer, Integer, Integer), Texto As String)
+        Dim Gerador As Classe_Gera_Boletos = Nothing
+        Gerador = New Classe_Gera_Boletos(Sub(Erros) Dispatcher.Invoke(Sub() Callback_Erro(Erros)),
+                                          Sub() Dispatcher.Invoke(Sub() Callback_Sucesso(Gerador)),
+                                          Sub(Porcentagem, Posicao, Total) Dispatcher.Invoke(Sub() Callback_Progresso(Posicao, Total - Posicao, Total)))
+        Task.Run(Sub() Gerador.Gerar_Boletos(Contas, Enumerador.Financeiro.Tela_De_Origem.Movimentos, If(Texto, "")))
+    End Sub
+
+    ''' <summary>The wait screen shown over this screen (or the shortcut screen) while slips are made.</summary>
+    Private Function Espera_Boletos() As Espera_Circular
+        Dim Raiz As Grid = If(Tela_Atalho IsNot Nothing AndAlso Tela_Raiz.Children.Contains(Tela_Atalho), Tela_Atalho.Tela_Raiz, Tela_Raiz)
+        Return TryCast(Arvore_Visual.Localiza_Visual_Children_Recursivo(Raiz, GetType(Espera_Circular)).LastOrDefault, Espera_Circular)
+    End Function
+
+    Private Sub Fechar_Espera_Boletos()
+        Dim Espera = Espera_Boletos()
+        If Espera IsNot Nothing Then Ocultar_Tela(Espera, 300, 0, True, Nothing, False, Nothing)
+    End Sub
+
+    ''' <summary>The slips were made: the e-mail screen opens with them.</summary>
+    Private Sub Exibir_Email_Tela_Movimento_Boleto(Controlador As Classe_Gera_Boletos)
+        Fechar_Espera_Boletos()
+        Enviar_Boletos_Email(Controlador)
+    End Sub
+
+    Private Sub Erro_Exibido_Controlador_Gera_Boleto(Mensagens As List(Of String))
+        Fechar_Espera_Boletos()
+        Exibir_Dialogo("Atenção", String.Join(Environment.NewLine, Mensagens), Retorna_Objeto_Foco_Aba_Atual(), True, AddressOf Retorna_Foco_Aba_Atual)
+    End Sub
+
+    Private Sub Progresso_Controlador_Gera_Boleto(Recebidos As Integer, Adicionados_Fila As Integer, Maximo As Integer)
+        Dim Espera = Espera_Boletos()
+        If Espera Is Nothing Then Exit Sub
+        Espera.Progresso_Texto = "&P de &MAX (%%%%%%%%%%%)"
+        Espera.Progresso_Valor = Recebidos
+        Espera.Progresso_Maximo = Maximo
+    End Sub
+
+    ''' <summary>
+    ''' The complementary text was given (laser slips): the slips of the sale's receivable accounts
+    ''' are made with it and opened for printing.
+    ''' </summary>
+    Private Sub carregar_Ordens(Texto As Object)
+        Dim Contas As New Classe_Financeiro_Contas_v2(Enumerador.Financeiro.Pagar_Receber.Pagar, Enumerador.Financeiro.Tela_De_Origem.Movimentos)
+        Contas.Pesquisar_Por_Ordem_Pai(Controlador_Movimento.Linha.Ordem_Financeiro, True)
+        Dim Tipo_Conta As String = Ex_Enumeradores.Ler_Codigo(Enumerador.Financeiro.Tipos_Conta.Receber)
+        Dim Ordens As List(Of Integer) = (From c As IFinanceiro_Contas In Contas.Lista Where c.Codigo_Tipo_Conta = Tipo_Conta Select c.Ordem).ToList
+        If Ordens.Count = 0 Then Exit Sub
+
+        Dim Raiz As Grid = Tela_Raiz
+        Dim Em_Si As Grid = Tela_Em_Si
+        If Tela_Atalho IsNot Nothing AndAlso Tela_Raiz.Children.Contains(Tela_Atalho) Then
+            Raiz = Tela_Atalho.Tela_Raiz
+            Em_Si = Tela_Atalho.Tela_Em_Si
+        End If
+        Dim Espera As New Espera_Circular
+        Espera.Mensagem.Text = ""
+        Espera.Mensagem_Auxilixar.Text = "Iniciando ..."
+        Espera.Mensagem_Auxilixar.Visibility = Visibility.Visible
+        Exibir_Tela(Espera, Raiz, Em_Si, True, 50)
+
+        Abrir_Boletos(Ordens,
+                      Sub(Gerador)
+                          Fechar_Espera_Boletos()
+                          Gerador.Abrir_Boletos()
+                          Grava_Log_V2(Acao_INTERMEDIARIO.IMPRESSAO, "Imprimiu boleto laser.", True, True)
+                      End Sub,
+                      AddressOf Erro_Exibido_Controlador_Gera_Boleto,
+                      AddressOf Progresso_Controlador_Gera_Boleto,
+                      CStr(Texto))
+    End Sub
+
+#End Region
+
+#Region "Recebimento"
+
+    ''' <summary>
+    ''' Opens the sale's payment panel over the screen. Iniciar_Recebimento starts the receiving
+    ''' (the save that follows the panel's confirmation then effects the sale's financial part and
+    ''' checks the employee may receive); Exibir_Tela_Recebimento shows the panel; Forma_Dinheiro
+    ''' goes straight to the cash form. A sale without items has nothing to receive.
+    ''' </summary>
+    Private Sub Chamar_Tela_Recebimento(Iniciar_Recebimento As Boolean, Exibir_Tela_Recebimento As Boolean, Optional Forma_Dinheiro As Boolean = False)
+        If Controlador_Movimento.Controlador_Itens.Lista_Sem_Excluidos.Count = 0 Then
+            Exibir_Dialogo("Atenção", "Lance ao menos um produto ou serviço antes de receber.", Retorna_Objeto_Foco_Aba_Atual(), False, AddressOf Retorna_Foco_Aba_Atual)
+            Exit Sub
+        End If
+        If Iniciar_Recebimento Then
+            If _Iniciado_Receber Then Exit Sub
+            _Iniciado_Receber = True
+        End If
+
+        Prepara_Aba_Financeiro()
+        _UC_Recebimento_Pagamento.Verifica_Troco(False)
+
+        If Exibir_Tela_Recebimento AndAlso Not Tela_Raiz.Children.Contains(_UC_Recebimento_Pagamento) Then
+            Exibir_Tela(_UC_Recebimento_Pagamento, Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
+        End If
+        If Forma_Dinheiro Then _UC_Recebimento_Pagamento.Forma_Dinheiro()
+    End Sub
+
+#End Region
+
 End Class

@@ -483,7 +483,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
 
         Dim Classe_Envio_Email_Boleto As New S9_Classes.Classe_Envio_Email_Boleto(_Cli_For_Email, Controlador.Boletos.Lista_Boletos)
-        Dim UC_EnviarEmail As New UC_Enviar_Email(Of S9_Classes.Classe_Envio_Email_Boleto)(Tela_Pai, Tela_Custom, Classe_Envio_Email_Boleto, , S9_Ambiente.Ambiente.Estilo_Borda_Fundo_Modulos.Em_T, Controle_Foco)
+        Dim UC_EnviarEmail As New UC_Enviar_Email(Of S9_Classes.Classe_Envio_Email_Boleto)(Tela_Pai, Tela_Custom, Classe_Envio_Email_Boleto, "", S9_Ambiente.Ambiente.Estilo_Borda_Fundo_Modulos.Em_T, Controle_Foco)
 
         Exibir_Tela(UC_EnviarEmail, Tela_Pai, Tela_Custom, True, 300)
     End Sub

@@ -124,7 +124,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
         End If
 
         ' Only non-deleted items are passed to the payment side, converted to views.
-        Controlador_Movimento.Controlador_Formas_Recebimento_Pagamento.Lista_Itens_Movimento = Controlador_Movimento.Controlador_Itens.Lista_Sem_Excluidos.Cast(Of Movimento_Item).Select(New Func(Of S9_Classes.Movimento_Item, View_Movimento_Prod_Serv)(Function(Item) View_Movimento_Prod_Serv.Retornar_View(Item))).ToList
+        Controlador_Movimento.Controlador_Formas_Recebimento_Pagamento.Lista_Itens_Movimento = Controlador_Movimento.Controlador_Itens.Lista_Sem_Excluidos.Cast(Of Movimento_Item).Select(New Func(Of S9_Classes.Movimento_Item, View_Movimento_Prod_Serv)(Function(Item) Item.Linha_Banco_Dados)).ToList
 
         Controlador_Movimento.Controlador_Formas_Recebimento_Pagamento.ICMS_Substituicao_Referente_Saida = Controlador_Movimento.Linha.ICMS_Subst_Valor_Somado
         Controlador_Movimento.Controlador_Formas_Recebimento_Pagamento.Despesa_Acessoria_Referente_Saida = Controlador_Movimento.Linha.Despesa_Acessoria

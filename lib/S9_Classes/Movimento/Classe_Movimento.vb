@@ -1135,6 +1135,11 @@ Public MustInherit Class Classe_Movimento
     Public Function Selecionar(Ordem As Integer) As Boolean
         Return Acha1(CLng(Ordem), CType(Nothing, String()), True)
     End Function
+
+    ''' <summary>Reads the movement of the key again (Selecionar) for a screen that awaits it; the result says whether it was found.</summary>
+    Public Function Seleciona_Linha(Ordem As Integer) As Task(Of Resultado_Acao)
+        Return Task.FromResult(New Resultado_Acao(Selecionar(Ordem)))
+    End Function
 #End Region
 
 #Region "Efetivar estoque"
