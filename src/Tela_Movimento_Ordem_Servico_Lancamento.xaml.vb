@@ -1058,7 +1058,7 @@ Public Class Tela_Movimento_Ordem_Servico_Lancamento
             Exit Sub
         End If
 
-        Dim UC_Email = New UC_Enviar_Email(Of Classe_Envio_Email_Ordens_Servico)(Me.Tela_Raiz, Me.Tela_Em_Si, New Classe_Envio_Email_Ordens_Servico(Me.Controlador), , , Me.B_Email)
+        Dim UC_Email = New UC_Enviar_Email(Of Classe_Envio_Email_Ordens_Servico)(Me.Tela_Raiz, Me.Tela_Em_Si, New Classe_Envio_Email_Ordens_Servico(Me.Controlador), "", S9_Ambiente.Ambiente.Estilo_Borda_Fundo_Modulos.Janela, Me.B_Email)
 
         S9_Funcoes.Modulo_Animacoes.Exibir_Tela(UC_Email, Me.Tela_Raiz, Me.Tela_Em_Si, True, 300, 0, True)
     End Sub

@@ -942,6 +942,24 @@ Partial Public Class ServiceOrderEntryControl
 
     End Sub
 
+    ''' <summary>The customer registered from here becomes the order's customer.</summary>
+    Private Sub Cli_For_Gravou_Cli_For(Cli_For As Cli_For)
+        Seta_Cliente(Cli_For.Ordem, Cli_For.Codigo)
+    End Sub
+
+    Private Sub Cli_For_Cadastro_Fechou_Tela()
+        Cliente_Busca.Focus()
+    End Sub
+
+    ''' <summary>The product registered from here becomes the order's product.</summary>
+    Private Sub Cli_For_Prod_Serv_Gravou_Prod_Serv(Prod_Serv As Prod_Serv)
+        Seta_Prod_Serv(Prod_Serv.Ordem, Prod_Serv.Codigo)
+    End Sub
+
+    Private Sub Cli_For_Prod_Serv_Cadastro_Fechou_Tela()
+        Produto_Busca.Focus()
+    End Sub
+
     Event PropertyChanged(ByVal obj As Object, ByVal args As System.ComponentModel.PropertyChangedEventArgs) Implements INotifyPropertyChanged.PropertyChanged
 
     ''' <summary>

@@ -242,7 +242,7 @@ Partial Public Class UC_Movimento_Ordem_Servico_Manutencao_Servicos
 
         ' This takes every item on the order whose stored Servico_Concluido is false, whatever the
         ' grid selection is.
-        Itens_Mudar = New List(Of Movimento_Item_Saida)(From I As Movimento_Item_Saida In CType(Tela_Pai.Controlador, S9_Classes.Classe_Movimento_Item_Saida_Tela_Ordem_Servico).Controlador_Itens.Lista_Itens Where Not I.Linha_Banco_Dados.Servico_Concluido)
+        Itens_Mudar = New List(Of Movimento_Item_Saida)(From I As Movimento_Item_Saida In CType(Tela_Pai.Controlador, S9_Classes.Classe_Saida_Tela_Ordem_Servico).Controlador_Itens.Lista_Sem_Excluidos Where Not I.Linha_Banco_Dados.Servico_Concluido)
 
         If Itens_Mudar.Count > 0 Then
             CType(Tela_Pai.Controlador, S9_Classes.Classe_Saida_Tela_Ordem_Servico).Passar_Servicos_Concluido_Nao_Concluido(Itens_Mudar)

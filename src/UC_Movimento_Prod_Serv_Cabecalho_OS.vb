@@ -418,7 +418,7 @@ Public Class UC_Movimento_Prod_Serv_Cabecalho_OS : Inherits UC_Movimento_Prod_Se
 
         Await Task.Run(Sub()
 
-                           Invoke(Sub()
+                           Dispatcher.Invoke(Sub()
 
                                       ' Nova_Linha must run first, because every read below is
                                       ' from the newly created line.

@@ -206,4 +206,24 @@ Public Class Movimento_Ordem_Servico
         End Set
     End Property
 
+    Private _Ordem_Funcionario_Entrega As Integer
+    Public Property Ordem_Funcionario_Entrega As Integer
+        Get
+            Return _Ordem_Funcionario_Entrega
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Funcionario_Entrega, value)
+        End Set
+    End Property
+
+    Private _Valor_Orcamento As Decimal
+    Public Property Valor_Orcamento As Decimal
+        Get
+            Return _Valor_Orcamento
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Valor_Orcamento, value)
+        End Set
+    End Property
+
 End Class

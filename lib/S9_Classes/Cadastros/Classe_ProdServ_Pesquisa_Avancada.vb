@@ -48,11 +48,14 @@ Public Class Classe_ProdServ_Pesquisa_Avancada
         End Set
     End Property
 
-    ''' <summary>The filters of the kinds of item and classification (the same object as Controlador_Filtro_Busca_Avancada).</summary>
-    Public ReadOnly Property Controlador_Filtro As Classe_ProdServ_Filtros
+    ''' <summary>The filters of the kinds of item and classification (the same object as Controlador_Filtro_Busca_Avancada; a screen may give its own).</summary>
+    Public Property Controlador_Filtro As Classe_ProdServ_Filtros
         Get
             Return Controlador_Filtro_Busca_Avancada
         End Get
+        Set(value As Classe_ProdServ_Filtros)
+            Controlador_Filtro_Busca_Avancada = DirectCast(value, Classe_ProdServ_Filtros_Avancados)
+        End Set
     End Property
 
     Public ReadOnly Property Controlador_Configuracoes_Busca_Avancada As Classe_ProdServ_Configuracoes_Busca_Avancada

@@ -32,6 +32,12 @@ Public Class Classe_Financeiro_Credito_Lancamento
         MyBase.New(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
     End Sub
 
+    ''' <summary>The number of the service order the entry is a deposit of (screens of the service orders).</summary>
+    Public Property Numero_Ordem_Servico As String = ""
+
+    ''' <summary>The entry is described by its service order: left blank, its description names the order (Numero_Ordem_Servico).</summary>
+    Public Property Descricao_Ordem_Servico As Boolean
+
     Public Overrides Sub Nova_Linha()
         MyBase.Nova_Linha()
         Linha.Data = Date.Today
@@ -99,6 +105,9 @@ Public Class Classe_Financeiro_Credito_Lancamento
         If Linha.Valor <= 0 Then Throw New Campo_Obrigatorio_Branco("Valor")
         If Linha.Ordem <> 0 Then Throw New Campo_Incorreto("Conta", "Um lançamento de crédito gravado não pode ser alterado.")
 
+        If Descricao_Ordem_Servico AndAlso String.IsNullOrWhiteSpace(Linha.Descricao) AndAlso Not String.IsNullOrWhiteSpace(Numero_Ordem_Servico) Then
+            Linha.Descricao = "Referente à OS " & Numero_Ordem_Servico
+        End If
         Dim Data As Date = If(Linha.Data, Date.Today)
         Linha.Ordem_Filial = Filial
         Linha.Ordem_Cli_For = Cli_For

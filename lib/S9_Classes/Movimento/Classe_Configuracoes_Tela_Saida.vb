@@ -127,7 +127,7 @@ Public Class Classe_Configuracoes_Tela_Saida
     ''' The code field of a row of another table kept in the setting Campo (the row's key): made once,
     ''' showing the stored row, and writing the chosen row's key back to the setting.
     ''' </summary>
-    Private Function Detalhe_Campo(Of T As Class)(Campo As String) As Detalhes_Sub_Tabela(Of T)
+    Protected Function Detalhe_Campo(Of T As Class)(Campo As String) As Detalhes_Sub_Tabela(Of T)
         If Not _Detalhes.ContainsKey(Campo) Then
             Dim Detalhe = New Detalhes_Sub_Tabela(Of T)(S9DbContext.Conexao, "Codigo", "Nome", "Ordem")
             Dim Valor = Ler(0, Campo)

@@ -1,5 +1,6 @@
 Imports S9_Ambiente
 Imports S9_Classe_Dados
+Imports S9_Utilitarios_Dados
 
 ''' <summary>
 ''' The service order data of a movement (table Movimento_Ordem_Servico): the number, the product
@@ -72,16 +73,87 @@ Public Class Classe_Movimento_Ordem_Servico
         End Set
     End Property
 
+    Private _Controlador_Movimento_Ordem_Servico_Importada As Classe_Movimento_Ordem_Servico_Importada
+
+    ''' <summary>The sales the items of the order read were imported into (read again at each use).</summary>
+    Public ReadOnly Property Controlador_Movimento_Ordem_Servico_Importada As Classe_Movimento_Ordem_Servico_Importada
+        Get
+            If _Controlador_Movimento_Ordem_Servico_Importada Is Nothing Then _Controlador_Movimento_Ordem_Servico_Importada = New Classe_Movimento_Ordem_Servico_Importada
+            _Controlador_Movimento_Ordem_Servico_Importada.Ordem_Movimento_Ordem_Servico = If(Linha Is Nothing, 0, Linha.Ordem)
+            _Controlador_Movimento_Ordem_Servico_Importada.Executa_Pesquisa(_Controlador_Movimento_Ordem_Servico_Importada.Monta_Query_Pro(_Controlador_Movimento_Ordem_Servico_Importada.Contexto_Lista), 1, True, True)
+            Return _Controlador_Movimento_Ordem_Servico_Importada
+        End Get
+    End Property
+
+    Private _Valor_Credito_Gerado_Movimento As Decimal
+
+    ''' <summary>The value of the customer's credit (deposit) tied to the order (Ordem_Credito_Cli_For), as Preencher_Valor_Credito_Gerado_Movimento read it.</summary>
+    Public ReadOnly Property Valor_Credito_Gerado_Movimento As Decimal
+        Get
+            Return _Valor_Credito_Gerado_Movimento
+        End Get
+    End Property
+
+    ''' <summary>Reads the value of the credit entry tied to the order (0 when none).</summary>
+    Public Sub Preencher_Valor_Credito_Gerado_Movimento()
+        Dim Ordem_Credito = If(Linha Is Nothing, 0, Linha.Ordem_Credito_Cli_For)
+        _Valor_Credito_Gerado_Movimento = 0
+        If Ordem_Credito <> 0 Then
+            Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+                _Valor_Credito_Gerado_Movimento = Contexto.Set(Of View_Financeiro_Credito)().Where(Function(C) C.Ordem = Ordem_Credito).Select(Function(C) C.Valor).FirstOrDefault()
+            End Using
+        End If
+        Envia_Propriedade_Alterada("Valor_Credito_Gerado_Movimento")
+    End Sub
+
+    Private _Detalhe_Funcionario_Entrega As Detalhes_Sub_Tabela(Of Funcionarios, Movimento_Ordem_Servico)
+
+    ''' <summary>The employee who delivered the order (Linha.Ordem_Funcionario_Entrega).</summary>
+    Public ReadOnly Property Detalhe_Funcionario_Entrega As Detalhes_Sub_Tabela(Of Funcionarios, Movimento_Ordem_Servico)
+        Get
+            If _Detalhe_Funcionario_Entrega Is Nothing Then
+                _Detalhe_Funcionario_Entrega = New Detalhes_Sub_Tabela(Of Funcionarios, Movimento_Ordem_Servico)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+                AddHandler _Detalhe_Funcionario_Entrega.Valor_SalvarChanged,
+                    Sub()
+                        Dim Valor = _Detalhe_Funcionario_Entrega.Valor_Salvar
+                        If Linha IsNot Nothing Then Linha.Ordem_Funcionario_Entrega = If(Valor Is Nothing OrElse Not IsNumeric(Valor), 0, CInt(Valor))
+                    End Sub
+            End If
+            Return _Detalhe_Funcionario_Entrega
+        End Get
+    End Property
+
+    ''' <summary>Writes the order's data tied to the movement given.</summary>
+    Public Overloads Sub Gravar_Linha(Ordem_Movimento As Integer)
+        Linha.Ordem_Movimento = Ordem_Movimento
+        Gravar_Linha()
+    End Sub
+
     ''' <summary>Reads the service order of the movement (a new one when it has none).</summary>
     Public Function Acha1_Movimento(Ordem_Movimento As Integer) As Boolean
         If Acha1(Function(O) O.Ordem_Movimento = Ordem_Movimento, Nothing, True) Then
             _Codigo_Prod_Serv = ""
             If Linha.Ordem_Prod_Serv.HasValue AndAlso Controlador_Prod_Serv.Acha1(Linha.Ordem_Prod_Serv.Value) Then _Codigo_Prod_Serv = Controlador_Prod_Serv.Linha.Codigo
+            Mostrar_Funcionario_Entrega()
+            Preencher_Valor_Credito_Gerado_Movimento()
             Return True
         End If
         Nova_Linha()
         Linha.Ordem_Movimento = Ordem_Movimento
+        Mostrar_Funcionario_Entrega()
+        Preencher_Valor_Credito_Gerado_Movimento()
         Return False
     End Function
+
+    ''' <summary>The delivery employee's field shows the one the order read keeps.</summary>
+    Private Sub Mostrar_Funcionario_Entrega()
+        Dim Ordem_Funcionario = Linha.Ordem_Funcionario_Entrega
+        If Ordem_Funcionario = 0 Then
+            Detalhe_Funcionario_Entrega.Inicializar()
+        Else
+            Detalhe_Funcionario_Entrega.Valor_Salvar = Ordem_Funcionario
+        End If
+        Linha.Ordem_Funcionario_Entrega = Ordem_Funcionario
+    End Sub
 
 End Class

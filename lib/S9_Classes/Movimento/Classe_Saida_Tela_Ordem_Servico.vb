@@ -361,6 +361,23 @@ Public Class Classe_Saida_Tela_Ordem_Servico
         End Get
     End Property
 
+    ''' <summary>Reads the movement of the key as the screens pass it (a whole number), with its items and order data.</summary>
+    Public Overloads Function Acha1(Ordem As Integer, Incluir As String(), Novo_Contexto As Boolean) As Boolean
+        Return Acha1(CLng(Ordem), Incluir, Novo_Contexto)
+    End Function
+
+    ''' <summary>Whether the discount of the order's items may be given: the screen shows the items' discount (in percent or in value).</summary>
+    Public ReadOnly Property Habilita_Desconto As Boolean
+        Get
+            Return Controlador_Configuracao.VISUALIZAR_PROD_SERV_DESCONTO_PERC OrElse Controlador_Configuracao.VISUALIZAR_PROD_SERV_DESCONTO_VALOR
+        End Get
+    End Property
+
+    ''' <summary>Checks an item being entered in the order by the rules of the order's items.</summary>
+    Public Sub Validar_Item(Item As Movimento_Item)
+        Controlador_Itens.Validar_Item(Item)
+    End Sub
+
     ''' <summary>Frees the order's movement that reading it took for the current employee (Acha1), as a screen that only looked at it leaves.</summary>
     Public Sub Libera_Movimento_Checkout()
         If Linha IsNot Nothing AndAlso Linha.Ordem <> 0 Then Controlador_Checkout.Fechou_Movimento(Linha.Ordem)
