@@ -169,6 +169,7 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Vendas por Cliente", "Relatorio_Vendas_Por_Cliente", Function() New Tela_Relatorio_Vendas_Por_Cliente)
         Entrada(SubMenu_Relatorios, "Tipos de Venda", "Relatorio_Vendas", Function() New Tela_Rel_Vendas(S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorio_Venda_Compra.Vendas))
         Entrada(SubMenu_Relatorios, "Curva ABC de Clientes", "Relatorio_Venda_Cliente_ABC", Function() New Tela_Rel_Venda_Cliente_ABC)
+        Entrada(SubMenu_Relatorios, "Curva ABC de Produtos", "Relatorio_Venda_Produtos_ABC", Function() New Tela_Rel_Venda_Produtos_ABC)
         Entrada(SubMenu_Relatorios, "Logs", "Relatorio_Logs", Function() New Tela_Rel_Logs)
         Entrada(SubMenu_Relatorios, "Extratos de Clientes e Fornecedores", "Relatorio_Documentos", Function() New Tela_Rel_Documentos)
         Menu_Principal.Movimento.Items.Add(SubMenu_Fiscal_SAT)
