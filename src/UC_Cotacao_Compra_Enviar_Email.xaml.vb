@@ -128,7 +128,7 @@ Public Class UC_Cotacao_Compra_Enviar_Email : Inherits System.Windows.Controls.U
         Tela.Exibir_Sem_Tela_Busca(Tela_Pai.Tela_Pai.Tela_Raiz, Tela_Em_Si, False, True, False, True, Ambiente.Estilo_Borda_Fundo_Modulos.Padrao)
 
         AddHandler Tela.Gravar_Layout,
-         Sub(Texto_E_Mail As String)
+         Sub(Texto_E_Mail As Configuracoes_Email_Layout, Tela_Filha As Boolean)
              ' The supplier must be set on the controller before Enviar_Email runs. Each call
              ' captures its own Item, so every editor sends to its own supplier.
              Controlador.Ordem_Fornecedor = Item.Ordem_Fornecedor

@@ -210,6 +210,94 @@ Public Class Classe_Movimento_Cotacao_Compra
         End Using
     End Sub
 
+#Region "E-mail, relatórios e pedidos"
+
+    ''' <summary>The e-mail to the suppliers, made by the screen when it is asked to send.</summary>
+    Public Property Controlador_Email As Classe_Movimento_Cotacao_Compra_Enviar_Email
+
+    Private _Controlador_Relatorios As Classe_Movimento_Cotacao_Compra_Relatorio
+
+    ''' <summary>The printed quotation.</summary>
+    Public ReadOnly Property Controlador_Relatorios As Classe_Movimento_Cotacao_Compra_Relatorio
+        Get
+            If _Controlador_Relatorios Is Nothing Then _Controlador_Relatorios = New Classe_Movimento_Cotacao_Compra_Relatorio(Me)
+            Return _Controlador_Relatorios
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Makes the purchase order of the quotation to the supplier chosen: an entry of the entry operation chosen with
+    ''' the products of the quotation (colour, size, quantity), priced by the product's last cost in the branch. The
+    ''' products that could not be put in the order come back with why; the order's description goes to
+    ''' Lista_Descricao_Sequencia.
+    ''' </summary>
+    Public Async Function Gerar_Pedido() As Task(Of Dictionary(Of Movimento_Item, Exception))
+        If Linha Is Nothing OrElse Linha.Ordem = 0 Then Throw New Campo_Incorreto("Cotação", "Grave a cotação antes de gerar o pedido.")
+        Dim Operacao = If(Detalhe_Operacao_Entrada.Valor_Salvar Is Nothing OrElse Not IsNumeric(Detalhe_Operacao_Entrada.Valor_Salvar), 0, CInt(Detalhe_Operacao_Entrada.Valor_Salvar))
+        If Operacao = 0 Then Throw New Campo_Obrigatorio_Branco("Operação", "O campo 'Operação' deve ser preenchido.")
+        Dim Fornecedor = Ordem_Fornecedor_Selecionado
+        If Fornecedor = 0 Then Throw New Campo_Obrigatorio_Branco("Fornecedor", "Selecione o fornecedor do pedido.")
+        Dim Produtos = Controlador_Cotacao_Prod_Serv.Itens.ToList()
+        If Produtos.Count = 0 Then Throw New Campo_Incorreto("Produtos", "A cotação não tem produtos.")
+        Dim Filial = Linha.Ordem_Filial
+        Dim Erros As New Dictionary(Of Movimento_Item, Exception)
+        Dim Sequencia = Await Task.Run(Function() Gravar_Pedido(Produtos, Fornecedor, Operacao, Filial, Erros))
+        If Sequencia <> "" Then Lista_Descricao_Sequencia.Add("Pedido " & Sequencia & " - " & Linha.Descricao)
+        Return Erros
+    End Function
+
+    ''' <summary>Gerar_Pedido: True when every product of the quotation went into the order.</summary>
+    Public Async Function Gera_Pedido(Tela_Raiz As Object, Tela_Em_Si As Object) As Task(Of Boolean)
+        Return (Await Gerar_Pedido()).Count = 0
+    End Function
+
+    ''' <summary>Writes the order of the products given (its sequence; "" when no product could go in it).</summary>
+    Private Function Gravar_Pedido(Produtos As List(Of View_Movimento_Cotacao_Compra_Prod_Serv), Fornecedor As Integer, Operacao As Integer, Filial As Integer,
+                                   Erros As Dictionary(Of Movimento_Item, Exception)) As String
+        Dim Pedido As New Classe_Movimento_Entrada_Tela_Entrada
+        Pedido.Nova_Linha()
+        Pedido.Linha.Ordem_Filial = Filial
+        Pedido.Inicia_Cli_For(Fornecedor)
+        Pedido.Controlador_Operacoes.Acha1_Movimento_Ordem(Operacao)
+        Dim Adicionados = 0
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            For Each Produto_Cotado In Produtos
+                Dim Item = Pedido.Controlador_Itens.Instanciar_Linha()
+                Try
+                    Dim Ordem_Prod_Serv = Produto_Cotado.Ordem_Prod_Serv
+                    Dim Produto = Contexto.Set(Of Prod_Serv)().AsNoTracking().FirstOrDefault(Function(P) P.Ordem = Ordem_Prod_Serv)
+                    If Produto Is Nothing Then Throw New Campo_Incorreto("Produto", "O produto " & Produto_Cotado.Prod_Serv_Codigo & " não foi encontrado.")
+                    If Produto_Cotado.Quantidade <= 0 Then Throw New Campo_Incorreto("Quantidade", "O produto " & Produto_Cotado.Prod_Serv_Codigo & " não tem quantidade.")
+                    Dim Custo = Contexto.Set(Of Prod_Serv_Filial)().Where(Function(P) P.Ordem_Prod_Serv = Ordem_Prod_Serv AndAlso P.Ordem_Filial = Filial).
+                        Select(Function(P) CType(P.Preco_Custo, Decimal?)).FirstOrDefault()
+                    With Item.Linha_Banco_Dados
+                        .Ordem_Prod_Serv = Produto.Ordem
+                        .Codigo = Produto.Codigo
+                        .Nome = Produto.Nome
+                        .Tipo = Produto.Tipo
+                        .Ordem_Cor = Produto_Cotado.Ordem_Cor
+                        .Ordem_Tamanho = Produto_Cotado.Ordem_Tamanho
+                    End With
+                    Item.Controlador_Movimento_Item = Pedido.Controlador_Itens
+                    Item.Preco_Unitario = If(Custo, 0D)
+                    Item.Quantidade = Produto_Cotado.Quantidade
+                    Pedido.Controlador_Itens.Lista_Adiciona_Linha(Item)
+                    Adicionados += 1
+                Catch ex As Exception
+                    Item.Linha_Banco_Dados.Codigo = Produto_Cotado.Prod_Serv_Codigo
+                    Item.Linha_Banco_Dados.Nome = Produto_Cotado.Prod_Serv_Nome
+                    Erros(Item) = ex
+                End Try
+            Next
+        End Using
+        If Adicionados = 0 Then Return ""
+        Pedido.Calcula_Campos_Totalizadores(Nothing)
+        Pedido.Gravar_Linha()
+        Return CStr(Pedido.Linha.Sequencia)
+    End Function
+
+#End Region
+
 #Region "Busca"
 
     ''' <summary>Searches the quotations whose description holds the text (all of them for an empty text).</summary>
