@@ -818,13 +818,13 @@ Public Class Tela_Configurar_Classes_Impostos
                 Case "Tabela de Preço Pauta Normal"
                     Passo_Selecionar = _UC_Classes_Impostos_Imposto
                     ICMS_Selecionar = _UC_Classes_Impostos_Imposto.UC_Imposto_ICMS
-                    _Slider = _UC_Classes_Impostos_Imposto.UC_Imposto_ICMS.JaltaRioComboBox_Tabela_Preco_Normal_Pauta
-                    _UC_Classes_Impostos_Imposto.UC_Imposto_ICMS.JaltaRioComboBox_Tabela_Preco_Normal_Pauta.Mensagem_Erro = Ex.Message
+                    _Slider = _UC_Classes_Impostos_Imposto.UC_Imposto_ICMS.IdealSoftComboBox_Tabela_Preco_Normal_Pauta
+                    _UC_Classes_Impostos_Imposto.UC_Imposto_ICMS.IdealSoftComboBox_Tabela_Preco_Normal_Pauta.Mensagem_Erro = Ex.Message
                 Case "Tabela de Preço Pauta Subst"
                     Passo_Selecionar = _UC_Classes_Impostos_Imposto
                     ICMS_Selecionar = _UC_Classes_Impostos_Imposto.UC_Imposto_ICMS
-                    _Slider = _UC_Classes_Impostos_Imposto.UC_Imposto_ICMS.JaltaRioComboBox_Tabela_Preco_Subst_Pauta
-                    _UC_Classes_Impostos_Imposto.UC_Imposto_ICMS.JaltaRioComboBox_Tabela_Preco_Subst_Pauta.Mensagem_Erro = Ex.Message
+                    _Slider = _UC_Classes_Impostos_Imposto.UC_Imposto_ICMS.IdealSoftComboBox_Tabela_Preco_Subst_Pauta
+                    _UC_Classes_Impostos_Imposto.UC_Imposto_ICMS.IdealSoftComboBox_Tabela_Preco_Subst_Pauta.Mensagem_Erro = Ex.Message
                 Case "PIS COFINS CST"
                     Passo_Selecionar = _UC_Classes_Impostos_PIS_COFINS
                     PIS_COFINS_Selecionar = _UC_Classes_Impostos_PIS_COFINS.UC_Impostos_Outros_PIS_COFINS

@@ -4,7 +4,7 @@ Imports System.Windows.Controls
 
 ''' <summary>
 ''' Shows (fade to 1) or hides (fade to 0) an element; see Opacidade.Animar_Opacidade. Panels,
-''' borders and scroll viewers also call them as their own methods; other elements call the
+''' borders, scroll viewers, content controls and text blocks also call them as their own methods; other elements call the
 ''' module, so an unqualified Exibir inside a screen keeps reaching the screens' own Exibir.
 ''' </summary>
 Public Module Extensoes_Opacidade
@@ -56,6 +56,21 @@ Public Module Extensoes_Opacidade
 
     <Extension()>
     Public Sub Ocultar(Elemento As ContentControl, Optional Tempo As Integer = 200, Optional Atraso As Integer = 0, Optional callback As Opacidade_CallBack = Nothing, Optional Alterar_Visibilidade As Boolean = True)
+        Ocultar(DirectCast(Elemento, UIElement), Tempo, Atraso, callback, Alterar_Visibilidade)
+    End Sub
+
+    <Extension()>
+    Public Sub Ocultar(Elemento As ContentControl, Ao_Terminar As Opacidade_CallBack)
+        Ocultar(DirectCast(Elemento, UIElement), 200, 0, Ao_Terminar, True)
+    End Sub
+
+    <Extension()>
+    Public Sub Exibir(Elemento As TextBlock, Optional Tempo As Integer = 200, Optional Atraso As Integer = 0, Optional callback As Opacidade_CallBack = Nothing, Optional Alterar_Visibilidade As Boolean = True)
+        Exibir(DirectCast(Elemento, UIElement), Tempo, Atraso, callback, Alterar_Visibilidade)
+    End Sub
+
+    <Extension()>
+    Public Sub Ocultar(Elemento As TextBlock, Optional Tempo As Integer = 200, Optional Atraso As Integer = 0, Optional callback As Opacidade_CallBack = Nothing, Optional Alterar_Visibilidade As Boolean = True)
         Ocultar(DirectCast(Elemento, UIElement), Tempo, Atraso, callback, Alterar_Visibilidade)
     End Sub
 

@@ -1,4 +1,6 @@
+Imports System.Runtime.CompilerServices
 Imports System.Windows.Input
+Imports System.Windows.Threading
 
 ''' <summary>The busy mouse pointer over the whole program while something is searched.</summary>
 Public Module Modulo_Cursor
@@ -9,6 +11,17 @@ Public Module Modulo_Cursor
 
     Public Sub Cursor_Normal()
         Mouse.OverrideCursor = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' The busy mouse pointer from now until the element's thread has done the work queued on it and is idle again;
+    ''' then the pointer there was before comes back.
+    ''' </summary>
+    <Extension()>
+    Public Sub Mouse_Tempo_Execucao(Elemento As DispatcherObject)
+        Dim Anterior As Cursor = Mouse.OverrideCursor
+        Mouse.OverrideCursor = Cursors.Wait
+        Elemento.Dispatcher.BeginInvoke(DispatcherPriority.ApplicationIdle, New Action(Sub() Mouse.OverrideCursor = Anterior))
     End Sub
 
 End Module

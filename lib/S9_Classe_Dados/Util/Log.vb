@@ -35,6 +35,11 @@ Namespace Util.Log
             Gravar_Entrada(Modulo.ToString, Telas.ToString, Acao.ToString, Descricao)
         End Sub
 
+        ''' <summary>An entry of a screen whose action is told in words.</summary>
+        Public Sub Escrever(Modulo As [Enum].Modulo, Telas As [Enum].Telas, Acao As String, Descricao As String)
+            Gravar_Entrada(Modulo.ToString, Telas.ToString, Acao, Descricao)
+        End Sub
+
         ''' <summary>An entry for an error: its message and where it happened.</summary>
         Public Sub Escrever(Erro As Exception)
             If Erro Is Nothing Then Exit Sub

@@ -55,7 +55,14 @@ Public Class Classe_Permissoes_Funcionario
     Public Shared Function Catalogo() As List(Of Funcionarios_Conf)
         If _Catalogo IsNot Nothing Then Return _Catalogo
         Dim Itens As New List(Of Funcionarios_Conf)
-        For Each Tipo In GetType(Permissoes).Assembly.GetTypes().Where(Function(T) T.IsSubclassOf(GetType(Permissoes)) AndAlso Not T.IsAbstract AndAlso Not T.ContainsGenericParameters)
+        Dim Tipos As Type()
+        Try
+            Tipos = GetType(Permissoes).Assembly.GetTypes()
+        Catch ex As ReflectionTypeLoadException
+            ' Types this machine cannot load (the screen helpers of WPF where WPF is missing) hold no permissions.
+            Tipos = ex.Types.Where(Function(T) T IsNot Nothing).ToArray()
+        End Try
+        For Each Tipo In Tipos.Where(Function(T) T.IsSubclassOf(GetType(Permissoes)) AndAlso Not T.IsAbstract AndAlso Not T.ContainsGenericParameters)
             If Tipo.GetConstructor({GetType(Integer)}) Is Nothing Then Continue For
             Dim Tela As String
             Try

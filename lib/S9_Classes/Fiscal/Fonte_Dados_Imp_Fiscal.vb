@@ -16,6 +16,16 @@ Public Class Fonte_Dados_Imp_Fiscal
                 Item("S", "Tributado pelo ISS", True), Item("SF", "Substituição tributária (ISS)", False), Item("SI", "Isento (ISS)", False), Item("SN", "Não incidência (ISS)", False)}
     End Function
 
+    ''' <summary>The situations of a product (T, F, I, N).</summary>
+    Public Function Itens_Produto() As List(Of Fonte_Dados_Imp_Fiscal)
+        Return Itens().Where(Function(I) Not I.Codigo.StartsWith("S")).ToList()
+    End Function
+
+    ''' <summary>The situations of a service (S, SF, SI, SN).</summary>
+    Public Function Itens_Servico() As List(Of Fonte_Dados_Imp_Fiscal)
+        Return Itens().Where(Function(I) I.Codigo.StartsWith("S")).ToList()
+    End Function
+
     Public Overrides Function ToString() As String
         Return Codigo & " - " & Nome
     End Function
