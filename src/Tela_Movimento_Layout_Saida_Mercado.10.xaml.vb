@@ -1736,4 +1736,72 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
 #End Region
 
+#Region "Gravação"
+
+    ''' <summary>A temporary warning balloon shown during a save; cleared when the save ends.</summary>
+    Private Balao_Aviso_Temporario As JaltaRioBalaoAviso
+
+    ''' <summary>The payment panel, when open over the screen, closes before the sale is saved.</summary>
+    Private Sub Close_FormasPagamentoMenuFiscal()
+        If _UC_Recebimento_Pagamento IsNot Nothing AndAlso Tela_Raiz.Children.Contains(_UC_Recebimento_Pagamento) Then
+            Ocultar_Tela(_UC_Recebimento_Pagamento, 300, 0, True, Nothing, False, Nothing)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The sale's checks before it is saved (Validar_Movimento); a refusal is shown on the
+    ''' balloon in use and in a dialog, and the save stops.
+    ''' </summary>
+    Private Function Antes_Gravar() As Boolean
+        Try
+            Validar_Movimento()
+            Return True
+        Catch ex As Exception
+            Retornar_Balao_Recebimento_Conforme_Situacao().Exibir_Falha()
+            Exibir_Dialogo("Atenção", ex.Message, Retorna_Objeto_Foco_Aba_Atual(), False, AddressOf Retorna_Foco_Aba_Atual)
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>A new sale starts, through the start screen when the settings call it.</summary>
+    Private Sub Chamar_Tela_Inicio()
+        Novo(False)
+    End Sub
+
+    ''' <summary>Lets the screen draw the balloon's busy state before the sale is written.</summary>
+    Private Async Function Balao_Finalizou_Async() As Task
+        Await Dispatcher.Yield(System.Windows.Threading.DispatcherPriority.Background)
+    End Function
+
+    ''' <summary>
+    ''' Writes the sale with its items and logs it; the balloon in use shows the result and a
+    ''' failure is shown in a dialog. True when written.
+    ''' </summary>
+    Private Async Function Processa_Baloes_Async() As Task(Of Boolean)
+        Dim Balao = Retornar_Balao_Recebimento_Conforme_Situacao()
+        Await Task.Yield()
+        Try
+            Controlador_Movimento.Gravar()
+            Grava_Log_V2(S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.SEM_ACAO, "Saída gravada. Total do Movimento: " & Controlador_Movimento.Linha.Preco_Final_Somado, True, True)
+            Balao.Exibir_Sucesso()
+            Return True
+        Catch ex As Exception
+            Balao.Exibir_Falha()
+            Exibir_Dialogo("Atenção", ex.Message, Retorna_Objeto_Foco_Aba_Atual(), True, AddressOf Retorna_Foco_Aba_Atual)
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' The saved sale shows its sequence in the header and its stock and financial state on the
+    ''' effect tabs, and counts as unchanged.
+    ''' </summary>
+    Private Sub Mudar_Estado_Gravacao_Movimento_Cabecalho()
+        TextBox_Sequencia.Text = CStr(Controlador_Movimento.Linha.Sequencia)
+        Mostra_Oculta_Efetivacao()
+        Controlador_Movimento.Movimento_Alterado = False
+    End Sub
+
+#End Region
+
 End Class

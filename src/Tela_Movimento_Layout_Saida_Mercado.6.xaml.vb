@@ -553,7 +553,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
         If Controlador_Movimento.Linha.Gravando_Ticket = True Then
             If Controlador_Movimento_Tela_Saida.Configuracoes_Movimento.IMPRIME_TICKET_AUTOMATICO_RECEBER OrElse Controlador_Movimento_Tela_Saida.Configuracoes_Movimento.IMPRIME_TICKET_AUTOMATICO_GRAVAR Then
 
-                Controlador_Movimento.Salvar()
+                Controlador_Movimento.Gravar()
                 Controlador_Movimento_Tela_Saida.Gravar_Linhas_Base_Offline()
 
                 Controlador_Movimento.Linha.Gravando_Ticket = False
