@@ -141,6 +141,17 @@ Partial Public Class Tela_Movimento_Saida
     Private Sub Sincronizar_Base_Online_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles Sincronizar_Base_Online.MouseUp
         Sincronizar_Saidas()
     End Sub
+
+    ''' <summary>
+    ''' Sends the sales still pending in the offline database to the main one (the sale controller's sync of the
+    ''' pending rows, which the POS layout runs before each save too); what the sync could not do is shown.
+    ''' </summary>
+    Private Async Sub Sincronizar_Saidas()
+        Dim Retorno = Await Controlador_Movimento.Sincronizar_Gravar_Linhas_Pendentes_Base_Offline_Async()
+        If Retorno?.Mensagens IsNot Nothing AndAlso Retorno.Mensagens.Any() Then
+            Exibir_Dialogo("Atenção", Retorno.Mensagens.First().Mensagem, Retorna_Objeto_Foco_Aba_Atual(), False, Nothing)
+        End If
+    End Sub
 #End Region
 
 #Region "Gravação"
