@@ -19,6 +19,8 @@ Public Class Classe_Movimento_Pedido_Venda
 
     Public Sub New(Pedido As Classe_Movimento)
         _Pedido = Pedido
+        Dim Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Tipos_Operacao.Saida))
+        Detalhe_Operacao.Filtro = Function(O) O.Entrada_Saida = Saida
         Dim Itens = Pedido.Controlador_Itens.Lista_Sem_Excluidos
         If Not Itens.Any(Function(I) I.Linha_Banco_Dados.Saldo > 0) AndAlso Not Pedido.Linha.Desefetivado_Estoque Then
             For Each Item In Itens
@@ -28,7 +30,7 @@ Public Class Classe_Movimento_Pedido_Venda
         Atualiza_Lista()
     End Sub
 
-    ''' <summary>The exit operation of the sale the delivery makes.</summary>
+    ''' <summary>The exit operation of the sale the delivery makes (exit operations only).</summary>
     Public ReadOnly Property Detalhe_Operacao As New Detalhes_Sub_Tabela(Of Operacoes)(S9DbContext.Conexao, "Codigo", "Nome", "Ordem")
 
     ''' <summary>The order's items still to be delivered (Saldo above zero).</summary>
