@@ -129,6 +129,126 @@ Public Class Classe_Movimento_Ordem_Servico
         Gravar_Linha()
     End Sub
 
+    ''' <summary>
+    ''' The order's row; the fields the screens bind through this controller (the details, the product's name) follow it
+    ''' when another row is read and when the row itself is changed.
+    ''' </summary>
+    Public Overrides Property Linha As Movimento_Ordem_Servico
+        Get
+            Return MyBase.Linha
+        End Get
+        Set(value As Movimento_Ordem_Servico)
+            If MyBase.Linha IsNot Nothing Then RemoveHandler MyBase.Linha.PropertyChanged, AddressOf Linha_PropertyChanged
+            MyBase.Linha = value
+            If value IsNot Nothing Then AddHandler value.PropertyChanged, AddressOf Linha_PropertyChanged
+            For i = 1 To 8
+                Envia_Propriedade_Alterada("Detalhe_" & i)
+            Next
+            Envia_Propriedade_Alterada("Nome_Prod_Serv")
+            Envia_Propriedade_Alterada("Ordem_Prod_Serv")
+        End Set
+    End Property
+
+    Private Sub Linha_PropertyChanged(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs)
+        If e.PropertyName IsNot Nothing AndAlso (e.PropertyName.StartsWith("Detalhe_") OrElse e.PropertyName = "Nome_Prod_Serv") Then Envia_Propriedade_Alterada(e.PropertyName)
+    End Sub
+
+    ''' <summary>The order's detail 1 (Linha.Detalhe_1), as the screen's field edits it.</summary>
+    Public Property Detalhe_1 As String
+        Get
+            Return If(Linha Is Nothing, "", Linha.Detalhe_1)
+        End Get
+        Set(value As String)
+            If Linha Is Nothing Then Exit Property
+            Linha.Detalhe_1 = value
+            Envia_Propriedade_Alterada("Detalhe_1")
+        End Set
+    End Property
+
+    ''' <summary>The order's detail 2 (Linha.Detalhe_2), as the screen's field edits it.</summary>
+    Public Property Detalhe_2 As String
+        Get
+            Return If(Linha Is Nothing, "", Linha.Detalhe_2)
+        End Get
+        Set(value As String)
+            If Linha Is Nothing Then Exit Property
+            Linha.Detalhe_2 = value
+            Envia_Propriedade_Alterada("Detalhe_2")
+        End Set
+    End Property
+
+    ''' <summary>The order's detail 3 (Linha.Detalhe_3), as the screen's field edits it.</summary>
+    Public Property Detalhe_3 As String
+        Get
+            Return If(Linha Is Nothing, "", Linha.Detalhe_3)
+        End Get
+        Set(value As String)
+            If Linha Is Nothing Then Exit Property
+            Linha.Detalhe_3 = value
+            Envia_Propriedade_Alterada("Detalhe_3")
+        End Set
+    End Property
+
+    ''' <summary>The order's detail 4 (Linha.Detalhe_4), as the screen's field edits it.</summary>
+    Public Property Detalhe_4 As String
+        Get
+            Return If(Linha Is Nothing, "", Linha.Detalhe_4)
+        End Get
+        Set(value As String)
+            If Linha Is Nothing Then Exit Property
+            Linha.Detalhe_4 = value
+            Envia_Propriedade_Alterada("Detalhe_4")
+        End Set
+    End Property
+
+    ''' <summary>The order's detail 5 (Linha.Detalhe_5), as the screen's field edits it.</summary>
+    Public Property Detalhe_5 As String
+        Get
+            Return If(Linha Is Nothing, "", Linha.Detalhe_5)
+        End Get
+        Set(value As String)
+            If Linha Is Nothing Then Exit Property
+            Linha.Detalhe_5 = value
+            Envia_Propriedade_Alterada("Detalhe_5")
+        End Set
+    End Property
+
+    ''' <summary>The order's detail 6 (Linha.Detalhe_6), as the screen's field edits it.</summary>
+    Public Property Detalhe_6 As String
+        Get
+            Return If(Linha Is Nothing, "", Linha.Detalhe_6)
+        End Get
+        Set(value As String)
+            If Linha Is Nothing Then Exit Property
+            Linha.Detalhe_6 = value
+            Envia_Propriedade_Alterada("Detalhe_6")
+        End Set
+    End Property
+
+    ''' <summary>The order's detail 7 (Linha.Detalhe_7), as the screen's field edits it.</summary>
+    Public Property Detalhe_7 As String
+        Get
+            Return If(Linha Is Nothing, "", Linha.Detalhe_7)
+        End Get
+        Set(value As String)
+            If Linha Is Nothing Then Exit Property
+            Linha.Detalhe_7 = value
+            Envia_Propriedade_Alterada("Detalhe_7")
+        End Set
+    End Property
+
+    ''' <summary>The order's detail 8 (Linha.Detalhe_8), as the screen's field edits it.</summary>
+    Public Property Detalhe_8 As String
+        Get
+            Return If(Linha Is Nothing, "", Linha.Detalhe_8)
+        End Get
+        Set(value As String)
+            If Linha Is Nothing Then Exit Property
+            Linha.Detalhe_8 = value
+            Envia_Propriedade_Alterada("Detalhe_8")
+        End Set
+    End Property
+
     ''' <summary>Reads the service order of the movement (a new one when it has none).</summary>
     Public Function Acha1_Movimento(Ordem_Movimento As Integer) As Boolean
         If Acha1(Function(O) O.Ordem_Movimento = Ordem_Movimento, Nothing, True) Then

@@ -33,9 +33,13 @@ Public Class Classe_Saida_Tela_Ordem_Servico_Manutencao
     ''' <summary>The delivery of the order needs its date, who it was delivered to and the employee who delivered it.</summary>
     Public Sub Validar_Dados_Entrega()
         Dim OS = Controlador_Movimento_Ordem_Servico
-        If OS.Linha.Entregue_Data Is Nothing Then Throw New Campo_Obrigatorio_Branco("Data Entrega")
-        If String.IsNullOrWhiteSpace(OS.Linha.Entregue_Para) Then Throw New Campo_Obrigatorio_Branco("Entregue Para")
-        Dim Funcionario = OS.Detalhe_Funcionario_Entrega.Valor_Salvar
+        Validar_Entrega(OS.Linha.Entregue_Data, OS.Linha.Entregue_Para, OS.Detalhe_Funcionario_Entrega.Valor_Salvar)
+    End Sub
+
+    ''' <summary>The rule of a delivery: its date, who received it and the employee (key) who delivered it are required.</summary>
+    Public Shared Sub Validar_Entrega(Data_Entrega As Date?, Entregue_Para As String, Funcionario As Object)
+        If Data_Entrega Is Nothing Then Throw New Campo_Obrigatorio_Branco("Data Entrega")
+        If String.IsNullOrWhiteSpace(Entregue_Para) Then Throw New Campo_Obrigatorio_Branco("Entregue Para")
         If Funcionario Is Nothing OrElse Not IsNumeric(Funcionario) OrElse CInt(Funcionario) = 0 Then Throw New Campo_Obrigatorio_Branco("Entregue Por")
     End Sub
 
