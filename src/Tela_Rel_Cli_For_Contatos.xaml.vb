@@ -257,7 +257,7 @@ Partial Public Class Tela_Rel_Cli_For_Contatos
 Handles Text_Tipo.Clicou_Lupa
 
         ' Only contact types with Inativo = False are offered for selection.
-        Dim Detalhe As Detalhes_Sub_Tabela(Of Contatos_Efetuados_Tipos) = Controlador.Detalhe_Tipo
+        Dim Detalhe As Detalhes_Sub_Tabela(Of Tipo_Contato_Efetuado) = Controlador.Detalhe_Tipo
 
         Detalhe.Selecionar(Tela_Raiz, Tela_Em_Si, "Tipos de Contatos Efetuados - Busca", Text_Tipo,
                            Nothing, Text_Tipo.Text, Function(A) A.Inativo = False, Nothing, Nothing, "",
@@ -265,10 +265,10 @@ Handles Text_Tipo.Clicou_Lupa
                            Ambiente.Estilo_Borda_Fundo_Modulos.Nenhum, Nothing, 0, True, True, True, "")
 
         'Precisa pegar a tela de resultado da pesquisa selecionar
-        Dim Tela_Resultado_Busca As Tela_Busca_Basicos(Of Contatos_Efetuados_Tipos, Contatos_Efetuados_Tipos) = _
+        Dim Tela_Resultado_Busca As Tela_Busca_Basicos(Of Tipo_Contato_Efetuado, Tipo_Contato_Efetuado) = _
             (From telas As UIElement In Tela_Raiz.Children Where _
-        telas.GetType() Is GetType(Tela_Busca_Basicos(Of Contatos_Efetuados_Tipos, _
-        Contatos_Efetuados_Tipos)) Select telas).FirstOrDefault()
+        telas.GetType() Is GetType(Tela_Busca_Basicos(Of Tipo_Contato_Efetuado, _
+        Tipo_Contato_Efetuado)) Select telas).FirstOrDefault()
 
         ' The lookup matches the exact generic type. If Selecionar put no such panel into
         ' Tela_Raiz, the screen is not resized.
@@ -420,6 +420,7 @@ Handles Text_Tipo.Clicou_Lupa
                         Dispatcher.BeginInvoke(
                             Sub()
                                 Controlador.Chamada_Abrir_Relatorio_Contato()
+                                Ocultar_Tela(Tela_Espera)
                             End Sub)
 
                     End Sub, Nothing, True, Nothing)
