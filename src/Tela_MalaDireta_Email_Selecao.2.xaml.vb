@@ -17,7 +17,7 @@ Partial Public Class Tela_MalaDireta_Email_Selecao
    ''' Runs the search behind a wait overlay, then shows either the first failing filter or the
    ''' result count.
    ''' </summary>
-   Private Async Sub Carregar_Tela() Handles Me.Carregando
+   Private Async Sub Carregar_Tela()
       Dim tempo As Integer = 200
 
       B_Selecionar.Focus()

@@ -81,7 +81,7 @@ Public Class Tela_MalaDireta_Email_Selecao
 #Region "[Botões]"
 
     Private Sub B_Selecionar_Click() Handles B_Selecionar.Click
-        Selecionar()
+        Carregar_Tela()
     End Sub
 
 #End Region

@@ -84,16 +84,16 @@ Partial Public Class UC_MalaDireta_Email_Selecao_Tipo_Produtos
                                                         Function(F As Subclasses) F.Ordem > 0)
 
             Case Tipos_Produtos_Tipos.Pesquisa_1
-                Exibir_Tela_Busca_Basico(Of Pesquisa_1)(Ambiente.Configuracao_Produto.PESQUISA_1 & " - Busca",
-                                                        Function(F As Pesquisa_1) F.Ordem > 0)
+                Exibir_Tela_Busca_Basico(Of Pesquisa1)(Ambiente.Configuracao_Produto.PESQUISA_1 & " - Busca",
+                                                        Function(F As Pesquisa1) F.Ordem > 0)
 
             Case Tipos_Produtos_Tipos.Pesquisa_2
-                Exibir_Tela_Busca_Basico(Of Pesquisa_2)(Ambiente.Configuracao_Produto.PESQUISA_2 & " - Busca",
-                                                        Function(F As Pesquisa_2) F.Ordem > 0)
+                Exibir_Tela_Busca_Basico(Of Pesquisa2)(Ambiente.Configuracao_Produto.PESQUISA_2 & " - Busca",
+                                                        Function(F As Pesquisa2) F.Ordem > 0)
 
             Case Tipos_Produtos_Tipos.Pesquisa_3
-                Exibir_Tela_Busca_Basico(Of Pesquisa_3)(Ambiente.Configuracao_Produto.PESQUISA_3 & " - Busca",
-                                                       Function(F As Pesquisa_3) F.Ordem > 0)
+                Exibir_Tela_Busca_Basico(Of Pesquisa3)(Ambiente.Configuracao_Produto.PESQUISA_3 & " - Busca",
+                                                       Function(F As Pesquisa3) F.Ordem > 0)
 
         End Select
 
