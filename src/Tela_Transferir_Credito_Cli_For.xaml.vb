@@ -139,7 +139,7 @@ Public Class Tela_Transferir_Credito_Cli_For
         Dim Tela As New Espera_Circular
         Dim Executou As Boolean
 
-        Mostrar_Tela(Tela_Em_Si, Tela)
+        Exibir_Tela(Tela, Tela_Em_Si)
         Await Task.Run(Sub() Executou = Controlador.Transferir())
         Ocultar_Tela(Tela, 300)
 
