@@ -314,8 +314,8 @@ Public Class Tela_Relatorio_Contas_Receber_Cartao_Credito_Vendedor
                                                         Tela_Em_Si,
                                                         DatePicker_Emissao_De,
                                                         Text_Vendedor_Cartao_Credito_Vendedor.Text,
-                                                        Margem_Tela:=New Thickness(10, 50, 10, 50),
-                                                        Controle_Retorno:=Text_Vendedor_Cartao_Credito_Vendedor)
+                                                        Padding_Raiz:=New Thickness(10, 50, 10, 50),
+                                                        Retorno_Foco_Cancelamento:=Text_Vendedor_Cartao_Credito_Vendedor)
                                         _Pesquisa_Vendedores.Exibir(CInt(Tempo))
                                         Elemento.Width = _Pesquisa_Vendedores.MinWidth
                                         If (TypeOf Janela Is JaltaRioControls.JaltaRioJanela_Host) Then

@@ -60,7 +60,7 @@ Public Class Classe_Cartao_Credito_Relatorio
     End Sub
 
     ''' <summary>The card accounts to receive of the branch, administrator (all when ""), kinds and period, by the date considered.</summary>
-    Public Function Monta_Query(Contas As IQueryable(Of Financeiro_Contas)) As IQueryable(Of Financeiro_Contas)
+    Public Overridable Function Monta_Query(Contas As IQueryable(Of Financeiro_Contas)) As IQueryable(Of Financeiro_Contas)
         Dim Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber)
         Dim Filial = CInt(Detalhe_Filial.Valor_Salvar)
         Dim Administradora = If(Detalhe_Adm_Cartao.Valor_Salvar Is Nothing, "", CStr(Detalhe_Adm_Cartao.Valor_Salvar).Trim())
