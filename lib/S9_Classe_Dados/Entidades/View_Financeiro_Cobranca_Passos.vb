@@ -203,4 +203,19 @@ Public Class View_Financeiro_Cobranca_Passos
         End Set
     End Property
 
+    ''' <summary>The name of the step (as the searches show it).</summary>
+    Public ReadOnly Property Nome_Passo_Cobranca As String
+        Get
+            Return Passo_Passos_Cobranca
+        End Get
+    End Property
+
+    ''' <summary>How many days the account is past its due date (0 when not yet due).</summary>
+    Public ReadOnly Property Dias_Atraso As Integer
+        Get
+            If Not Data_Vencimento.HasValue Then Return 0
+            Return Math.Max(0, CInt((Date.Today - Data_Vencimento.Value.Date).TotalDays))
+        End Get
+    End Property
+
 End Class
