@@ -65,6 +65,7 @@ Public Class Classe_Saida_Tela_Ordem_Servico_Manutencao
         If Linha Is Nothing OrElse Linha.Ordem = 0 Then Throw New Campo_Incorreto("OS", "Encontre ou grave uma O.S. antes.")
         Dim Saida As New Classe_Movimento_Saida_Tela_Saida
         Saida.Nova_Linha()
+        If Linha.Ordem_Cli_For <> 0 Then Saida.Inicia_Cli_For(Linha.Ordem_Cli_For)
         Dim Ordem_Operacao = Controlador_Configuracao.Detalhe_Operacao_Saida.Valor_Salvar
         If Ordem_Operacao IsNot Nothing AndAlso IsNumeric(Ordem_Operacao) AndAlso CInt(Ordem_Operacao) <> 0 Then
             Dim Ordem = CInt(Ordem_Operacao)
