@@ -175,7 +175,7 @@ Partial Public Class UC_Remarcacao_Preco_Filtros
            Me.Tela_Pai.Tela_Raiz,
            Me.Tela_Pai.Tela_Em_Si,
            Data_Compra,
-           CType(Busca_Fornecedor, TextBox).Text, , Busca_Fornecedor, checar_este_campo:=False)
+           CType(Busca_Fornecedor, TextBox).Text, , Busca_Fornecedor)
 
     End Sub
 
@@ -266,10 +266,7 @@ Partial Public Class UC_Remarcacao_Preco_Filtros
     Private Sub Produto_Clicou_Lupa() Handles Busca_Prod_Serv.Clicou_Lupa
         Me._Pesquisa_Prod_Serv = New Tela_Busca_ProdServ_Avancada(Tipo_Busca_Avancada_Prod_Serv.Prod_Serv_Livre, True,
                                                                        "Estilo_Borda_Externa_Cadastro",
-                                                                       "Estilo_Expander_Busca_Cadastro",
-                                                                       layout_Inicial:="",
-                                                                       Iniciar_Pesquisa_Automaticamente:=False,
-                                                                       UC_Texto_Adicional:=New UC_Texto_Adicional_Busca_Avancada_2)
+                                                                       "Estilo_Expander_Busca_Cadastro")
         Me._Pesquisa_Prod_Serv.UC_Botoes_Adicionais.Visibility = Visibility.Collapsed
         ' Only Controlador_Filtro is cleared. The advanced filter is set field by field below.
         Me._Pesquisa_Prod_Serv.Controlador.Controlador_Filtro.Limpar_Propriedades()

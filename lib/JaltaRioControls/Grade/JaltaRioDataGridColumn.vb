@@ -1175,6 +1175,18 @@ Public Class JaltaRioDataGridColumn
         End Set
     End Property
 
+    Public Shared ReadOnly BackgroundProperty As DependencyProperty = DependencyProperty.Register("Background", GetType(Brush), GetType(JaltaRioDataGridColumn))
+
+    ''' <summary>The background of the text of the column's cells (also set through the column's Style).</summary>
+    Public Property Background As Brush
+        Get
+            Return CType(GetValue(BackgroundProperty), Brush)
+        End Get
+        Set(value As Brush)
+            SetValue(BackgroundProperty, value)
+        End Set
+    End Property
+
     Public Shared ReadOnly StyleProperty As DependencyProperty = DependencyProperty.Register("Style", GetType(Style), GetType(JaltaRioDataGridColumn))
 
     ''' <summary>A style for the column's cells written against the column: its setters and data triggers are given to the cell's text.</summary>
@@ -1402,6 +1414,7 @@ Public Class JaltaRioDataGridColumn
         If ReadLocalValue(Margem_TextoProperty) IsNot DependencyProperty.UnsetValue Then Texto.Margin = Margem_Texto
         Aplicar_Fonte(Texto)
         If Foreground IsNot Nothing Then Texto.Foreground = Foreground
+        If Background IsNot Nothing Then Texto.Background = Background
         Texto.Style = If(ElementStyle, Estilo_Do_Texto())
         Dim Ligacao = Ligacao_Exibicao()
         If Ligacao IsNot Nothing Then BindingOperations.SetBinding(Texto, TextBlock.TextProperty, Ligacao)

@@ -36,13 +36,43 @@ Public Class View_Prod_Serv_Remarcacao_Precos
         End Set
     End Property
 
-    Private _Remarcar As String
-    Public Property Remarcar As String
+    Private _Remarcar As Boolean = True
+    Public Property Remarcar As Boolean
         Get
             Return _Remarcar
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Remarcar, value)
+        End Set
+    End Property
+
+    Private _Preco_Origem As Decimal
+    Public Property Preco_Origem As Decimal
+        Get
+            Return _Preco_Origem
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Preco_Origem, value)
+        End Set
+    End Property
+
+    Private _Preco_Atual As Decimal
+    Public Property Preco_Atual As Decimal
+        Get
+            Return _Preco_Atual
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Preco_Atual, value)
+        End Set
+    End Property
+
+    Private _Preco_Novo As Decimal
+    Public Property Preco_Novo As Decimal
+        Get
+            Return _Preco_Novo
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Preco_Novo, value)
         End Set
     End Property
 

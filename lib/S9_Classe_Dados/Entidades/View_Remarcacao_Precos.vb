@@ -16,4 +16,14 @@ Public Class View_Remarcacao_Precos
         End Set
     End Property
 
+    Private _Nome As String
+    Public Property Nome As String
+        Get
+            Return _Nome
+        End Get
+        Set(value As String)
+            SetProperty(_Nome, value)
+        End Set
+    End Property
+
 End Class
