@@ -50,6 +50,7 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Cadastros, "Cotações", "Cotacoes", Function() New Tela_Cotacoes)
         Entrada(Menu_Principal.Cadastros, "Apagar Tabela de Preço", "Apagar_Tabela_Preco", Function() New Tela_Apagar_Tabela_Preco)
         Entrada(Menu_Principal.Cadastros, "Inativar Clientes", "Inativar_Clientes", Function() New Tela_Rotina_Inativar_Cliente)
+        Entrada(Menu_Principal.Cadastros, "Análise de Crédito Pendente", "Analise_Credito_Pendente", Function() New Tela_Analise_Credito_Pendente)
         Entrada(Menu_Principal.Cadastros, "Plano de Contas Nível 1", "Plano_Contas1", Function() New Tela_Plano_Contas_Nivel1_Basico)
         Entrada(Menu_Principal.Cadastros, "Plano de Contas Nível 2", "Plano_Contas2", Function() New Tela_Plano_Contas_Nivel2_Basico)
         Entrada(Menu_Principal.Cadastros, "Plano de Contas Nível 1 - Busca", "Plano_Contas1", Function() New Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Plano_Contas1, S9_Classe_Dados.Plano_Contas1, S9_Classes.Classe_Plano_Contas1, Tela_Plano_Contas_Nivel1)("Plano de Contas Nível 1 - Busca", {"Busca_Simples"}, "", "Estilo_Borda_Externa_Financeiro", "Nome", Nothing, Nothing, Nothing, False, False, Nothing, "", "Últimos Acessados", Nothing, True, Nothing, False, Ambiente.Versao_Shop.Normal))

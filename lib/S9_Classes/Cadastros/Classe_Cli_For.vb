@@ -160,6 +160,16 @@ Public Class Classe_Cli_For
         End Get
     End Property
 
+    Private _Controlador_Credito As S9Classe_Dados(Of Cli_For_Ficha_Credito)
+
+    ''' <summary>The credit form of the row (Cli_For_Ficha_Credito, kept under the customer's Ordem).</summary>
+    Public ReadOnly Property Controlador_Credito As S9Classe_Dados(Of Cli_For_Ficha_Credito)
+        Get
+            If _Controlador_Credito Is Nothing Then _Controlador_Credito = New S9Classe_Dados(Of Cli_For_Ficha_Credito)(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+            Return _Controlador_Credito
+        End Get
+    End Property
+
     Private _Controlador_Mala As Classe_Cli_For_Mala
 
     ''' <summary>The mailing groups of the row (Acha_Mala_Direta lists them).</summary>
