@@ -109,7 +109,7 @@ Public Class UC_Rel_Lucratividade_Produto_Geral
 
                                                         End Sub
 
-        _Pesquisa_Cliente.Abrir_Selecao(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Me.DatePicker_Data_Inicial, Me.Text_Fornecedor.Text, New Thickness(10, 50, 10, 50), Me.Text_Fornecedor, False, True, True, True, True)
+        _Pesquisa_Cliente.Abrir_Selecao(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Me.DatePicker_Data_Inicial, Me.Text_Fornecedor.Text, New Windows.Thickness(10, 50, 10, 50), Me.Text_Fornecedor, False, True, True, True, True)
 
 
     End Sub

@@ -180,6 +180,8 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Histórico de Contatos", "Relatorio_Historico_Contatos", Function() New Tela_Rel_Cli_For_Contatos)
         Entrada(SubMenu_Relatorios, "Cheques por Emissão", "Relatorio_Cheques_Emissao", Function() New Tela_Rel_Contas_Receber_Cheques_Emissao)
         Entrada(SubMenu_Relatorios, "Cartões por Vendedor", "Relatorio_Cartoes_Vendedor", Function() New Tela_Relatorio_Contas_Receber_Cartao_Credito_Vendedor)
+        Entrada(SubMenu_Relatorios, "Lucratividade Agrupada", "Relatorio_Lucratividade_Agrupada", Function() New Tela_Rel_Lucratividade_Agrupada)
+        Entrada(SubMenu_Relatorios, "Lucratividade por Produto", "Relatorio_Lucratividade_Produto", Function() New Tela_Rel_Lucratividade_Produto)
         Entrada(SubMenu_Relatorios, "Logs", "Relatorio_Logs", Function() New Tela_Rel_Logs)
         Entrada(SubMenu_Relatorios, "Extratos de Clientes e Fornecedores", "Relatorio_Documentos", Function() New Tela_Rel_Documentos)
         Menu_Principal.Movimento.Items.Add(SubMenu_Fiscal_SAT)
