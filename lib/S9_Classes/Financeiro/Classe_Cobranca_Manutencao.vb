@@ -113,6 +113,7 @@ Public Class Classe_Cobranca_Manutencao
     Public ReadOnly Property Detalhe_Passo_Prorrogar As New Classe_Cobranca_Manutencao_Prorrogar_Passo(Me)
     Public ReadOnly Property Detalhe_Passo_Pular_Passo As New Classe_Cobranca_Manutencao_Pular_Passo(Me)
     Public ReadOnly Property Detalhe_Desconto As New Classe_Cobranca_Manutencao_Desconto(Me)
+    Public ReadOnly Property Detalhe_Passo_Protesto As New Classe_Cobranca_Manutencao_Passo_Protesto(Me)
 
     ''' <summary>What the employee may do with the collection e-mails (screen Tela_Cobranca_Manutencao).</summary>
     Public ReadOnly Property Controlador_Permissoes_Email As Permissoes_Email
