@@ -127,6 +127,19 @@ Partial Public Class Tela_Busca_Simples(Of Tipo_Contexto As S9DbContext,
         Troca_Template(Math.Max(0, Array.IndexOf(Nomes_Templates, _Layout_Utilizar)), False)
     End Sub
 
+    ''' <summary>
+    ''' Opens the edit screen of a register from another screen, without the search: the edit screen (its own name
+    ''' naming the recent items and layouts) is shown over the calling screen (Tela_Raiz_Origem, Tela_Em_Si_Origem,
+    ''' the latter disabled meanwhile) and leaves it when closed (Remove_Tela). Registro: the calling screen's row it
+    ''' is opened for; the caller reads that register into the controller (Controlador), which the edit screen shows.
+    ''' </summary>
+    Public Sub New(Tela_Raiz_Origem As Grid, Tela_Em_Si_Origem As Grid, Registro As Object)
+        Me.New(GetType(Tipo_Tela_Edicao).Name, Nothing)
+
+        Tela_Edicao.IsEnabled = True
+        Modulo_Animacoes.Exibir_Tela(Tela_Edicao, Tela_Raiz_Origem, Tela_Em_Si_Origem, True, 300, 0, True, Nothing, Nothing, True, Nothing)
+    End Sub
+
     ''' <summary>Puts the panel (when given) in the grid and returns it.</summary>
     Private Function Coloca_Painel(Painel As UserControl, Destino As Panel) As UserControl
         If Not Painel Is Nothing Then Destino.Children.Add(Painel)

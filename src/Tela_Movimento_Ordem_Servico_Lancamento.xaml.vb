@@ -206,7 +206,7 @@ Public Class Tela_Movimento_Ordem_Servico_Lancamento
 
         ' Acha1 runs on the thread pool. The handler below is attached only after the load has
         ' finished.
-        Await Task.Run(Sub() _Busca_Simples_Drawback.Controlador.Acha1(Me.Controlador.Controlador_Movimento_Ordem_Servico.Linha.Ordem, Nothing, False))
+        Await Task.Run(Sub() _Busca_Simples_Drawback.Controlador.Acha1(Me.Controlador.Controlador_Movimento_Ordem_Servico.Linha.Ordem_Movimento, Nothing, False))
 
         AddHandler _Busca_Simples_Drawback.Controlador.Controlador_Movimento_Ordem_Servico_Credito.PropertyChanged,
             Sub(o As Object, a As PropertyChangedEventArgs)
@@ -653,6 +653,19 @@ Public Class Tela_Movimento_Ordem_Servico_Lancamento
                 Exit Sub
 
             Case Valida_GravacaoEventArgs.enumTipoOperacao.Gravar
+
+                ' Second pass, from the spinner's shown callback: the order is written through the controller, whose
+                ' Gravacao_Concluida hides the spinner; the written values become the clean baseline.
+                If Me._Espera_Gravar_OS IsNot Nothing Then
+                    Try
+                        Me.Controlador.Gravar()
+                        Me._DChecker.Start()
+                    Catch ex As Exception
+                        e.Ocorreu_Erro = True
+                        S9_Funcoes.Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", S9_Funcoes.Tamanhos_Dialogo_Modal.Padrão, Nothing, Me.B_Gravar_2)
+                    End Try
+                    Exit Sub
+                End If
 
                 ' The header Ordem is copied into the OS row. It is 0 while the order has not been
                 ' saved yet.
