@@ -351,6 +351,29 @@ Partial Public Class ConsignmentItemsControl
     End Sub
 
 #Region " Serie "
+
+    ''' <summary>
+    ''' The lupa of the serial number lists the serials consigned of the product being entered, the lupa of the lot
+    ''' the lots of that product in the branch; the one chosen fills Serie_Lancamento or Lote_Lancamento.
+    ''' </summary>
+    Private Sub Serie_Clicou_Lupa(sender As Object, e As JaltaRioControls.Clicou_LupaEventArgs)
+        Dim Produto = _Detalhe_Prod_Serv_Lancamento.Linha_Detalhe
+        If Produto Is Nothing OrElse Produto.Ordem = 0 Then
+            Dialogo_Modal.Mostrar("Atenção", "O campo 'Produto' deve ser preenchido.", Busca_Produto)
+            Exit Sub
+        End If
+        Dim Ordem_Produto = Produto.Ordem
+        If sender Is Busca_Serie Then
+            Dim Series = Tela_Pai.Controlador.Series_Consignadas(Ordem_Produto).Select(Function(S) New Consignacao_Itens_SerieDetalhe With {.Ordem_Prod_Serv_Serie = S.Key, .Serie = S.Value})
+            _Tela_Pesquisa_Serie = New Tela_Busca_Basico_Objeto(Of Consignacao_Itens_SerieDetalhe)(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_em_Si, "Séries - Busca", Series, {"Serie"}, {"Série"}, Busca_Serie, Busca_Serie)
+        Else
+            Dim Filial = CInt(Ambiente.Filial_Atual.Instancia.Ordem)
+            _Tela_Pesquisa_Lote = New Tela_Busca_Basicos(Of View_Prod_Serv_Lotes, View_Prod_Serv_Lotes)(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_em_Si, "Lotes - Busca", Busca_Lote, Nothing, Busca_Lote.Text, Nothing,
+                                                                                                          Function(L As View_Prod_Serv_Lotes) L.Ordem_Prod_Serv = Ordem_Produto AndAlso L.Ordem_Filial = Filial,
+                                                                                                          {"Lote", "Data_Fabricacao", "Data_Validade", "Ordem", "Quantidade"}, "Lote", Nothing, Nothing, New Thickness(30, 25, 30, 25), Busca_Lote)
+        End If
+    End Sub
+
     Private Sub _Tela_Pesquisa_Serie_Selecionou_Entidade(ByVal Entidade_Selecionada As System.Collections.Generic.List(Of Consignacao_Itens_SerieDetalhe)) Handles _Tela_Pesquisa_Serie.Selecionou_Entidade
         ' Only the first selected entry is used. An empty or missing selection clears the value,
         ' as does closing the search window.

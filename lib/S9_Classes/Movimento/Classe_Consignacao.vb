@@ -227,6 +227,19 @@ Public Class Classe_Consignacao
         Atualiza_Calculados()
     End Sub
 
+    ''' <summary>The serial numbers of the product consigned to the customer chosen (their key and number).</summary>
+    Public Function Series_Consignadas(Ordem_Prod_Serv As Integer) As List(Of KeyValuePair(Of Integer, String))
+        Dim Cliente = Classe_Consignacao_Configuracoes.Ordem(Detalhe_Cli_For_Busca)
+        Dim Consignado = Codigos_Operacao().Consignado
+        Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+            Dim Movimentos = Contexto.Set(Of Movimento)().Where(Function(M) M.Ordem_Cli_For = Cliente AndAlso M.Tipo_Operacao = Consignado).Select(Function(M) M.Ordem)
+            Return Contexto.Set(Of View_Movimento_Prod_Serv_Serie)().AsNoTracking().
+                Where(Function(S) S.Ordem_Prod_Serv = Ordem_Prod_Serv AndAlso Movimentos.Contains(S.Ordem_Movimento)).
+                Select(Function(S) New With {S.Ordem_Prod_Serv_Serie, S.Serie}).Distinct().ToList().
+                Select(Function(S) New KeyValuePair(Of Integer, String)(S.Ordem_Prod_Serv_Serie, S.Serie)).ToList()
+        End Using
+    End Function
+
     ''' <summary>Tells the totals (and each line's balance not informed) again.</summary>
     Public Sub Atualiza_Calculados()
         For Each Item In Lista
