@@ -33,7 +33,15 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
     ''' <summary>The simulation of discounting the titles chosen at a bank.</summary>
     Public ReadOnly Property Simulador As New Classe_Financeiro_Simulador_Desconto
     ''' <summary>The date the accounts are settled (or discounted) on.</summary>
-    Public Property Data_Quitacao As Date? = Date.Today
+    Private _Data_Quitacao As Date? = Date.Today
+    Public Property Data_Quitacao As Date?
+        Get
+            Return _Data_Quitacao
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data_Quitacao, value)
+        End Set
+    End Property
     ''' <summary>The bank's charges of a discount or custody, in money and in percent of the titles.</summary>
     Public Property Valor_Taxa_Reais As Decimal
     Public Property Valor_Taxa_Porcentagem As Decimal
