@@ -116,6 +116,13 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_v2
         End Get
     End Property
 
+    ''' <summary>Whether installments were entered.</summary>
+    Public ReadOnly Property Tem_Parcelas As Boolean
+        Get
+            Return Lista_Formas_Contas IsNot Nothing AndAlso Lista_Formas_Contas.Count > 0
+        End Get
+    End Property
+
     ''' <summary>Clears what is being typed (value, installments, first due date), keeping the installments entered.</summary>
     Public Overridable Sub Limpar_Propriedades()
         Valor = 0
