@@ -33,6 +33,7 @@ Public Module Relatorio
                      Optional Titulo_Janela As String = "",
                      Optional Aguardar As Boolean = False)
         If Lista Is Nothing Then Lista = New Object() {}
+        Retirar_Esperas()
         If Imprimir_Direto Then
             Imprimir(Lista, Modelo, Impressora, False)
             Focar_Retorno()
@@ -205,6 +206,24 @@ Public Module Relatorio
         Linha.Background = Media.Brushes.WhiteSmoke
         Return Linha
     End Function
+
+    ''' <summary>
+    ''' Takes away the wait overlays (Espera_Circular) over the screen of Retorno_Foco, the screen that asks for the report:
+    ''' the screens show one while the report is read and open the report from its display, leaving it to go when the
+    ''' report opens.
+    ''' </summary>
+    Private Sub Retirar_Esperas()
+        Dim Elemento = TryCast(Retorno_Foco, DependencyObject)
+        While Elemento IsNot Nothing
+            Dim Painel = TryCast(Elemento, Panel)
+            If Painel IsNot Nothing Then
+                For Each Espera In Painel.Children.OfType(Of S9_Funcoes.Espera_Circular)().ToList()
+                    S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(Espera)
+                Next
+            End If
+            Elemento = Media.VisualTreeHelper.GetParent(Elemento)
+        End While
+    End Sub
 
     Private Sub Focar_Retorno()
         If Retorno_Foco Is Nothing Then Exit Sub
