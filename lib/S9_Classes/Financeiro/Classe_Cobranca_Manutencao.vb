@@ -125,13 +125,29 @@ Public Class Classe_Cobranca_Manutencao
         End Get
     End Property
 
+    ''' <summary>
+    ''' The kinds of step the configuration stores (Grupos_Passos_Cobranca_Itens.Tipo_Passo) and the kinds the collection
+    ''' screen opens its panels by: an informal letter is the warning letter, a registered one the statement.
+    ''' </summary>
+    Private Shared ReadOnly Tipos_Tela As New Dictionary(Of Passos_Cobranca, Passos_Cobranca) From {
+        {Passos_Cobranca.Ligacao, Passos_Cobranca.Ligacao_Telefonica}, {Passos_Cobranca.VisitaCobrador, Passos_Cobranca.Visita},
+        {Passos_Cobranca.EnviaCartaInformal, Passos_Cobranca.Impressao_Carta_Aviso}, {Passos_Cobranca.EnviaCartaRegistrada, Passos_Cobranca.Impressao_Extrato},
+        {Passos_Cobranca.EnviaE_Mail, Passos_Cobranca.Email}, {Passos_Cobranca.EnviaProtesto, Passos_Cobranca.Protesto}}
+
+    ''' <summary>The code of the kind the screen opens for the kind of step configured (the code itself when it has none).</summary>
+    Public Shared Function Codigo_Tipo_Tela(Tipo_Passo As String) As String
+        Dim Configurado = Ex_Enumeradores.Listar(Of Passos_Cobranca)(Nothing).FirstOrDefault(Function(E) TypeOf E.Codigo Is String AndAlso CStr(E.Codigo) = Tipo_Passo)
+        If Configurado Is Nothing OrElse Not Tipos_Tela.ContainsKey(CType(Configurado.Valor, Passos_Cobranca)) Then Return Tipo_Passo
+        Return CStr(Ex_Enumeradores.Ler_Codigo(Tipos_Tela(CType(Configurado.Valor, Passos_Cobranca))))
+    End Function
+
     ''' <summary>The name of the kind of the step chosen (as the step configuration shows it).</summary>
     Public ReadOnly Property Nome_Tipo_Passo As String
         Get
             If Passo_Selecionado Is Nothing OrElse String.IsNullOrEmpty(Passo_Selecionado.Tipo_Passo_Cobranca) Then Return ""
             Dim Codigo = Passo_Selecionado.Tipo_Passo_Cobranca
-            Dim Tipo = Ex_Enumeradores.Listar(Of Passos_Cobranca)(Nothing).FirstOrDefault(Function(E) TypeOf E.Codigo Is String AndAlso CStr(E.Codigo) = Codigo)
-            Return If(Tipo Is Nothing, Codigo, Tipo.Nome)
+            Dim Configurado = Tipos_Tela.Where(Function(P) CStr(Ex_Enumeradores.Ler_Codigo(P.Value)) = Codigo).Select(Function(P) P.Key).ToList()
+            Return If(Configurado.Count = 0, Codigo, Ex_Enumeradores.Ler_Nome(Configurado(0)))
         End Get
     End Property
 
@@ -190,7 +206,7 @@ Public Class Classe_Cobranca_Manutencao
     ''' <summary>Makes the row the step Item of the group: its kind, name and due date (the account's due date plus its days late).</summary>
     Private Shared Sub Atribuir_Passo(Passo As View_Financeiro_Cobranca_Passos, Item As Grupos_Passos_Cobranca_Itens)
         Passo.Ordem_Grupo_Item = Item.Ordem
-        Passo.Tipo_Passo_Cobranca = Item.Tipo_Passo
+        Passo.Tipo_Passo_Cobranca = Codigo_Tipo_Tela(Item.Tipo_Passo)
         Passo.Passo_Passos_Cobranca = If(String.IsNullOrEmpty(Item.Descricao), Item.Sequencia.ToString(), Item.Descricao)
         Passo.Data_Prevista = If(Passo.Data_Vencimento.HasValue, Passo.Data_Vencimento.Value.Date.AddDays(Item.Dias_Atraso), Date.Today)
         Passo.Concluido = False
