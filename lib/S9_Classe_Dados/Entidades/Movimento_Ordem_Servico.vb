@@ -226,4 +226,378 @@ Public Class Movimento_Ordem_Servico
         End Set
     End Property
 
+    ' The ten lines of the reported problem.
+    Private _Problema_Relatado_1 As String
+    Public Property Problema_Relatado_1 As String
+        Get
+            Return _Problema_Relatado_1
+        End Get
+        Set(value As String)
+            SetProperty(_Problema_Relatado_1, value)
+        End Set
+    End Property
+
+    Private _Problema_Relatado_2 As String
+    Public Property Problema_Relatado_2 As String
+        Get
+            Return _Problema_Relatado_2
+        End Get
+        Set(value As String)
+            SetProperty(_Problema_Relatado_2, value)
+        End Set
+    End Property
+
+    Private _Problema_Relatado_3 As String
+    Public Property Problema_Relatado_3 As String
+        Get
+            Return _Problema_Relatado_3
+        End Get
+        Set(value As String)
+            SetProperty(_Problema_Relatado_3, value)
+        End Set
+    End Property
+
+    Private _Problema_Relatado_4 As String
+    Public Property Problema_Relatado_4 As String
+        Get
+            Return _Problema_Relatado_4
+        End Get
+        Set(value As String)
+            SetProperty(_Problema_Relatado_4, value)
+        End Set
+    End Property
+
+    Private _Problema_Relatado_5 As String
+    Public Property Problema_Relatado_5 As String
+        Get
+            Return _Problema_Relatado_5
+        End Get
+        Set(value As String)
+            SetProperty(_Problema_Relatado_5, value)
+        End Set
+    End Property
+
+    Private _Problema_Relatado_6 As String
+    Public Property Problema_Relatado_6 As String
+        Get
+            Return _Problema_Relatado_6
+        End Get
+        Set(value As String)
+            SetProperty(_Problema_Relatado_6, value)
+        End Set
+    End Property
+
+    Private _Problema_Relatado_7 As String
+    Public Property Problema_Relatado_7 As String
+        Get
+            Return _Problema_Relatado_7
+        End Get
+        Set(value As String)
+            SetProperty(_Problema_Relatado_7, value)
+        End Set
+    End Property
+
+    Private _Problema_Relatado_8 As String
+    Public Property Problema_Relatado_8 As String
+        Get
+            Return _Problema_Relatado_8
+        End Get
+        Set(value As String)
+            SetProperty(_Problema_Relatado_8, value)
+        End Set
+    End Property
+
+    Private _Problema_Relatado_9 As String
+    Public Property Problema_Relatado_9 As String
+        Get
+            Return _Problema_Relatado_9
+        End Get
+        Set(value As String)
+            SetProperty(_Problema_Relatado_9, value)
+        End Set
+    End Property
+
+    Private _Problema_Relatado_10 As String
+    Public Property Problema_Relatado_10 As String
+        Get
+            Return _Problema_Relatado_10
+        End Get
+        Set(value As String)
+            SetProperty(_Problema_Relatado_10, value)
+        End Set
+    End Property
+
+    ' The ten lines of the problem found.
+    Private _Problema_Encontrado_1 As String
+    Public Property Problema_Encontrado_1 As String
+        Get
+            Return _Problema_Encontrado_1
+        End Get
+        Set(value As String)
+            SetProperty(_Problema_Encontrado_1, value)
+        End Set
+    End Property
+
+    Private _Problema_Encontrado_2 As String
+    Public Property Problema_Encontrado_2 As String
+        Get
+            Return _Problema_Encontrado_2
+        End Get
+        Set(value As String)
+            SetProperty(_Problema_Encontrado_2, value)
+        End Set
+    End Property
+
+    Private _Problema_Encontrado_3 As String
+    Public Property Problema_Encontrado_3 As String
+        Get
+            Return _Problema_Encontrado_3
+        End Get
+        Set(value As String)
+            SetProperty(_Problema_Encontrado_3, value)
+        End Set
+    End Property
+
+    Private _Problema_Encontrado_4 As String
+    Public Property Problema_Encontrado_4 As String
+        Get
+            Return _Problema_Encontrado_4
+        End Get
+        Set(value As String)
+            SetProperty(_Problema_Encontrado_4, value)
+        End Set
+    End Property
+
+    Private _Problema_Encontrado_5 As String
+    Public Property Problema_Encontrado_5 As String
+        Get
+            Return _Problema_Encontrado_5
+        End Get
+        Set(value As String)
+            SetProperty(_Problema_Encontrado_5, value)
+        End Set
+    End Property
+
+    Private _Problema_Encontrado_6 As String
+    Public Property Problema_Encontrado_6 As String
+        Get
+            Return _Problema_Encontrado_6
+        End Get
+        Set(value As String)
+            SetProperty(_Problema_Encontrado_6, value)
+        End Set
+    End Property
+
+    Private _Problema_Encontrado_7 As String
+    Public Property Problema_Encontrado_7 As String
+        Get
+            Return _Problema_Encontrado_7
+        End Get
+        Set(value As String)
+            SetProperty(_Problema_Encontrado_7, value)
+        End Set
+    End Property
+
+    Private _Problema_Encontrado_8 As String
+    Public Property Problema_Encontrado_8 As String
+        Get
+            Return _Problema_Encontrado_8
+        End Get
+        Set(value As String)
+            SetProperty(_Problema_Encontrado_8, value)
+        End Set
+    End Property
+
+    Private _Problema_Encontrado_9 As String
+    Public Property Problema_Encontrado_9 As String
+        Get
+            Return _Problema_Encontrado_9
+        End Get
+        Set(value As String)
+            SetProperty(_Problema_Encontrado_9, value)
+        End Set
+    End Property
+
+    Private _Problema_Encontrado_10 As String
+    Public Property Problema_Encontrado_10 As String
+        Get
+            Return _Problema_Encontrado_10
+        End Get
+        Set(value As String)
+            SetProperty(_Problema_Encontrado_10, value)
+        End Set
+    End Property
+
+    ' The ten lines of the service performed.
+    Private _Servico_Realizado_1 As String
+    Public Property Servico_Realizado_1 As String
+        Get
+            Return _Servico_Realizado_1
+        End Get
+        Set(value As String)
+            SetProperty(_Servico_Realizado_1, value)
+        End Set
+    End Property
+
+    Private _Servico_Realizado_2 As String
+    Public Property Servico_Realizado_2 As String
+        Get
+            Return _Servico_Realizado_2
+        End Get
+        Set(value As String)
+            SetProperty(_Servico_Realizado_2, value)
+        End Set
+    End Property
+
+    Private _Servico_Realizado_3 As String
+    Public Property Servico_Realizado_3 As String
+        Get
+            Return _Servico_Realizado_3
+        End Get
+        Set(value As String)
+            SetProperty(_Servico_Realizado_3, value)
+        End Set
+    End Property
+
+    Private _Servico_Realizado_4 As String
+    Public Property Servico_Realizado_4 As String
+        Get
+            Return _Servico_Realizado_4
+        End Get
+        Set(value As String)
+            SetProperty(_Servico_Realizado_4, value)
+        End Set
+    End Property
+
+    Private _Servico_Realizado_5 As String
+    Public Property Servico_Realizado_5 As String
+        Get
+            Return _Servico_Realizado_5
+        End Get
+        Set(value As String)
+            SetProperty(_Servico_Realizado_5, value)
+        End Set
+    End Property
+
+    Private _Servico_Realizado_6 As String
+    Public Property Servico_Realizado_6 As String
+        Get
+            Return _Servico_Realizado_6
+        End Get
+        Set(value As String)
+            SetProperty(_Servico_Realizado_6, value)
+        End Set
+    End Property
+
+    Private _Servico_Realizado_7 As String
+    Public Property Servico_Realizado_7 As String
+        Get
+            Return _Servico_Realizado_7
+        End Get
+        Set(value As String)
+            SetProperty(_Servico_Realizado_7, value)
+        End Set
+    End Property
+
+    Private _Servico_Realizado_8 As String
+    Public Property Servico_Realizado_8 As String
+        Get
+            Return _Servico_Realizado_8
+        End Get
+        Set(value As String)
+            SetProperty(_Servico_Realizado_8, value)
+        End Set
+    End Property
+
+    Private _Servico_Realizado_9 As String
+    Public Property Servico_Realizado_9 As String
+        Get
+            Return _Servico_Realizado_9
+        End Get
+        Set(value As String)
+            SetProperty(_Servico_Realizado_9, value)
+        End Set
+    End Property
+
+    Private _Servico_Realizado_10 As String
+    Public Property Servico_Realizado_10 As String
+        Get
+            Return _Servico_Realizado_10
+        End Get
+        Set(value As String)
+            SetProperty(_Servico_Realizado_10, value)
+        End Set
+    End Property
+
+    ' The budget: the customer contacted, its approval and by whom, its notes and the deadline to finish.
+    Private _Cliente_Contactado As Boolean
+    Public Property Cliente_Contactado As Boolean
+        Get
+            Return _Cliente_Contactado
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Cliente_Contactado, value)
+        End Set
+    End Property
+
+    Private _Orcamento_Aprovado As Boolean
+    Public Property Orcamento_Aprovado As Boolean
+        Get
+            Return _Orcamento_Aprovado
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Orcamento_Aprovado, value)
+        End Set
+    End Property
+
+    Private _Orcamento_Aprovado_Por As String
+    Public Property Orcamento_Aprovado_Por As String
+        Get
+            Return _Orcamento_Aprovado_Por
+        End Get
+        Set(value As String)
+            SetProperty(_Orcamento_Aprovado_Por, value)
+        End Set
+    End Property
+
+    Private _Orcamento_Obs1 As String
+    Public Property Orcamento_Obs1 As String
+        Get
+            Return _Orcamento_Obs1
+        End Get
+        Set(value As String)
+            SetProperty(_Orcamento_Obs1, value)
+        End Set
+    End Property
+
+    Private _Orcamento_Obs2 As String
+    Public Property Orcamento_Obs2 As String
+        Get
+            Return _Orcamento_Obs2
+        End Get
+        Set(value As String)
+            SetProperty(_Orcamento_Obs2, value)
+        End Set
+    End Property
+
+    Private _Orcamento_Obs3 As String
+    Public Property Orcamento_Obs3 As String
+        Get
+            Return _Orcamento_Obs3
+        End Get
+        Set(value As String)
+            SetProperty(_Orcamento_Obs3, value)
+        End Set
+    End Property
+
+    Private _Orcamento_Prazo_Conclusao As Date?
+    Public Property Orcamento_Prazo_Conclusao As Date?
+        Get
+            Return _Orcamento_Prazo_Conclusao
+        End Get
+        Set(value As Date?)
+            SetProperty(_Orcamento_Prazo_Conclusao, value)
+        End Set
+    End Property
+
 End Class
