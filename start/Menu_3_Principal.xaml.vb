@@ -48,6 +48,7 @@ Public Class Menu_3_Principal
         Menu_Principal.Cadastros.Items.Add(SubMenu_Cad_Relatorios_CliFor_Cred_Cli)
         Entrada(Menu_Principal.Cadastros, "Cidades", "Cidades", Function() New Tela_Cidades)
         Entrada(Menu_Principal.Cadastros, "Cotações", "Cotacoes", Function() New Tela_Cotacoes)
+        Entrada(Menu_Principal.Cadastros, "Tabelas de Preço - Busca", "Configurar_Tabelas_Precos", Function() New Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Tabelas_Preco, S9_Classe_Dados.Tabelas_Preco, S9_Classes.Classe_Tabelas_Preco, Tela_Configura_Preco)("Tabelas de Preço - Busca", {"Busca_Simples"}, "", "Estilo_Borda_Externa_Cadastro", "Nome", Nothing, Nothing, Nothing, False, False, Nothing, "", "Últimos Acessados", Nothing, True, Nothing, False, Ambiente.Versao_Shop.Todas))
         Entrada(Menu_Principal.Cadastros, "Apagar Tabela de Preço", "Apagar_Tabela_Preco", Function() New Tela_Apagar_Tabela_Preco)
         Entrada(Menu_Principal.Cadastros, "Inativar Clientes", "Inativar_Clientes", Function() New Tela_Rotina_Inativar_Cliente)
         Entrada(Menu_Principal.Cadastros, "Análise de Crédito Pendente", "Analise_Credito_Pendente", Function() New Tela_Analise_Credito_Pendente)

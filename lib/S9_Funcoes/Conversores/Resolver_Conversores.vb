@@ -1,19 +1,23 @@
 Imports System.Globalization
 Imports System.Windows.Data
 
-Namespace Conversores
+Namespace Conversores.Resolver_Conversores
+
+    ''' <summary>Which text the payment-plan grid shows for a code (the parameter of Conversor, written in the markup as
+    ''' Resolver_Conversores.Tipos.*).</summary>
+    Public Enum Tipos
+        Tipo_Data_Percentual
+        Tipo_Percentual
+        Tipo_Respostas_Nao_Usa
+    End Enum
+
     ''' <summary>
     ''' Shows the codes of the payment-plan grid as text; the parameter (Tipos) says which: interval type ("M" months,
-    ''' "D" days, "V" fixed due dates), percentage, or a quantity where 0 means "Não usa".
+    ''' "D" days, "V" fixed due dates), percentage, or a quantity where 0 means "Não usa". Without a Tipos parameter
+    ''' the value goes as it is.
     ''' </summary>
-    Public Class Resolver_Conversores
+    Public Class Conversor
         Implements IValueConverter
-
-        Public Enum Tipos
-            Tipo_Data_Percentual
-            Tipo_Percentual
-            Tipo_Respostas_Nao_Usa
-        End Enum
 
         Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.Convert
             If Not TypeOf parameter Is Tipos Then Return value
