@@ -1,4 +1,4 @@
-Imports System.Runtime.CompilerServices
+﻿Imports System.Runtime.CompilerServices
 Imports S9_Ambiente
 Imports S9_Classe_Dados
 Imports S9_Utilitarios_Dados
@@ -955,6 +955,16 @@ Public Class Classe_Configuracoes_Tela_Saida
             Return Ler(0)
         End Get
         Set(value As Integer)
+            Gravar_Campo(value)
+        End Set
+    End Property
+
+    ''' <summary>The least value an installment of a sale may have (0: no minimum).</summary>
+    Public Property PARCELAMENTO_VALOR_MINIMO_PARCELA As Decimal
+        Get
+            Return Ler(0D)
+        End Get
+        Set(value As Decimal)
             Gravar_Campo(value)
         End Set
     End Property

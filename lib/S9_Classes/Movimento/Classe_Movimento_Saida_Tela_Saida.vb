@@ -1,4 +1,4 @@
-Imports S9_Classe_Dados
+﻿Imports S9_Classe_Dados
 Imports S9_Excecao.Excecoes.Validacao
 Imports System.Threading.Tasks
 Imports S9_Ambiente.Enumerador
@@ -347,6 +347,28 @@ Public Class Classe_Movimento_Saida_Tela_Saida
     ''' </summary>
     Public Function Retorna_Limite_Parcelas(Especie_ID As Guid, Identificador_WorkFlow As Guid) As Integer
         Return Configuracoes_Movimento.PARCELAMENTO_QUANTIDADE_MAXIMA_PARCELAS
+    End Function
+
+    ''' <summary>
+    ''' The least value of an installment of a sale: the sale screen's setting (PARCELAMENTO_VALOR_MINIMO_PARCELA, 0: no
+    ''' minimum). As for the limit, no register holds minimums per payment species or workflow.
+    ''' </summary>
+    Public Function Retorna_Valor_Minimo_Parcelas(Especie_ID As Guid, Identificador_WorkFlow As Guid) As Decimal
+        Return Configuracoes_Movimento.PARCELAMENTO_VALOR_MINIMO_PARCELA
+    End Function
+
+    ''' <summary>
+    ''' Sends the sales still pending in the offline database to the main one. Without the offline database in use
+    ''' nothing is pending. No sync of the offline database to the main one exists in this program: working on the
+    ''' offline database, the result says that its sales were not sent, and they stay there.
+    ''' </summary>
+    Public Function Sincronizar_Gravar_Linhas_Pendentes_Base_Offline_Async() As Task(Of Retorno_Sincronizacao)
+        Dim Retorno As New Retorno_Sincronizacao
+        If S9_Ambiente.Ambiente.Sistema.Instancia.Utilizando_Base_Offline Then
+            Retorno.Mensagens.Add(New Retorno_Sincronizacao.Mensagem_Sincronizacao("As vendas da base de dados offline não foram enviadas à base principal.",
+                                                                                   E_CodMensagem_Sincronizar.Base_Offline_Nao_Sincronizada))
+        End If
+        Return Task.FromResult(Retorno)
     End Function
 
     ''' <summary>
