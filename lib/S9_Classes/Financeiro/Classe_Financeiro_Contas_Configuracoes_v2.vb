@@ -492,6 +492,16 @@ Public Class Classe_Financeiro_Contas_Configuracoes_v2
         End Get
     End Property
 
+    ''' <summary>How many boleto and booklet slips may be made (0: no limit).</summary>
+    Public Property Quantidade_Impressoes_Boleto_Carne_Permitidas As Integer
+        Get
+            Return CInt(Valor("Quantidade_Impressoes_Boleto_Carne_Permitidas", 0))
+        End Get
+        Set(value As Integer)
+            Definir("Quantidade_Impressoes_Boleto_Carne_Permitidas", value)
+        End Set
+    End Property
+
     ''' <summary>The fee charged per cheque put in custody.</summary>
     Public Property TAXA_FOLHA_CHEQUE_CUSTODIA As Decimal
         Get

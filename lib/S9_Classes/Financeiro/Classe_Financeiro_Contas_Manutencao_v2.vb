@@ -165,4 +165,32 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
         Return True
     End Function
 
+    ''' <summary>
+    ''' Throws when the boleto and booklet slips already made in the branch (receivable accounts of kind Boleto or Carnê
+    ''' that have our number) reach the number allowed (Quantidade_Impressoes_Boleto_Carne_Permitidas of the settings of
+    ''' the receivables maintenance; 0: no limit). Its message is shown to the user as is.
+    ''' </summary>
+    Public Shared Sub Verificar_Quantidade_Impressoes_Boleto_Carne_Permitidas()
+        Dim Permitidas = Ler_Configuracoes(Pagar_Receber.Receber, Tela_De_Origem.Manutencao_Contas).Quantidade_Impressoes_Boleto_Carne_Permitidas
+        If Permitidas <= 0 Then Exit Sub
+        Dim Emitidos = Contar_Boletos_Carnes_Emitidos()
+        If Emitidos >= Permitidas Then
+            Throw New InvalidOperationException("A quantidade de impressões de boletos e carnês permitida (" & Permitidas & ") já foi atingida.")
+        End If
+    End Sub
+
+    ''' <summary>The receivable accounts of kind Boleto or Carnê of the current branch that have our number (their slip was made).</summary>
+    Public Shared Function Contar_Boletos_Carnes_Emitidos() As Integer
+        Dim Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber)
+        Dim Boleto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Boleto)
+        Dim Carne = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Carne)
+        Dim Filial As Integer = If(S9_Ambiente.Ambiente.Filial_Atual.Instancia Is Nothing, 0, CInt(S9_Ambiente.Ambiente.Filial_Atual.Instancia.Ordem))
+        Using Contexto = S9DbContext.Conectar(S9_Ambiente.Ambiente.Banco_Dados.Conexao_Shop9, S9_Ambiente.Ambiente.Banco_Dados.Caminho_ArqID)
+            Return Contexto.Set(Of Financeiro_Contas)().Count(
+                Function(C) C.Pagar_Receber = Receber AndAlso (Filial = 0 OrElse C.Ordem_Filial = Filial) AndAlso
+                            (C.Tipo = Boleto OrElse C.Tipo = Carne OrElse C.Tipo_Conta = Boleto OrElse C.Tipo_Conta = Carne) AndAlso
+                            C.Nosso_Numero IsNot Nothing AndAlso C.Nosso_Numero <> "")
+        End Using
+    End Function
+
 End Class

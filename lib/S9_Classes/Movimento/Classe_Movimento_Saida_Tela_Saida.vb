@@ -29,6 +29,19 @@ Public Class Classe_Movimento_Saida_Tela_Saida
         End Get
     End Property
 
+    Private _Controlador_Financeiro As Classe_Movimento_Saida_Financeiro
+
+    ''' <summary>The finance of the sale (its receivable accounts), read again when the movement's financial order changes.</summary>
+    Public ReadOnly Property Controlador_Financeiro As Classe_Movimento_Saida_Financeiro
+        Get
+            Dim Ordem_Financeiro As Integer = If(Linha Is Nothing, 0, Linha.Ordem_Financeiro)
+            If _Controlador_Financeiro Is Nothing OrElse _Controlador_Financeiro.Ordem_Financeiro <> Ordem_Financeiro Then
+                _Controlador_Financeiro = New Classe_Movimento_Saida_Financeiro(Ordem_Financeiro)
+            End If
+            Return _Controlador_Financeiro
+        End Get
+    End Property
+
 #Region "Troca simplificada"
 
     Private ReadOnly _Controladores_Entrada As New List(Of Classe_Entrada_Tela_Troca_Simplificada)
