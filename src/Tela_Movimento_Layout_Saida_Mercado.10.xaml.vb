@@ -1804,4 +1804,57 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
 #End Region
 
+#Region "Cartão (TEF) na gravação"
+
+    ''' <summary>The answer to the last note sent during the card payment (cStat 100 when authorised).</summary>
+    Private Retorno_ConsultaNF As Classe_Movimento_NFe.Retorno_Consulta_Situacao
+
+    ''' <summary>The state of the window that holds the screen (Normal when it is not in one).</summary>
+    Public ReadOnly Property WindowState As WindowState
+        Get
+            Dim Janela = Window.GetWindow(Me)
+            Return If(Janela Is Nothing, WindowState.Normal, Janela.WindowState)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Ends a note sent (or a receipt printed) during the card payment: the sale's fiscal documents are read again, a
+    ''' note not authorised shows its reason, and the end is logged with the kind of document.
+    ''' </summary>
+    Private Function ConcluirEnvioNota(Tipo As Enumerador.TipoDocSaida) As System.Threading.Tasks.Task
+        Dim Retorno = Retorno_ConsultaNF
+        Retorno_ConsultaNF = Nothing
+        If Controlador_Movimento.Linha IsNot Nothing AndAlso Controlador_Movimento.Linha.Ordem <> 0 Then
+            Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
+        End If
+        If Retorno IsNot Nothing AndAlso Retorno.cStat <> 100 AndAlso Not String.IsNullOrEmpty(Retorno.xMotivo) Then
+            Exibir_Dialogo("Atenção", Retorno.xMotivo, Retorna_Objeto_Foco_Aba_Atual(), False, Nothing)
+        End If
+        Grava_Log_V2(Acao_INTERMEDIARIO.SEM_ACAO, "Envio pelo TEF concluído (" & Tipo.ToString() & ")" &
+                     If(Retorno Is Nothing, "", ": " & Retorno.cStat & " " & Retorno.xMotivo), True, True)
+        Return System.Threading.Tasks.Task.FromResult(0)
+    End Function
+
+    ''' <summary>
+    ''' Starts the card payment (TEF) of what the sale receives by card, with this screen issuing the note and printing
+    ''' the receipt; True when a payment started.
+    ''' </summary>
+    Private Function Iniciar_TEF_Cartao_Credito_Pagamento_Moeda_Digital() As System.Threading.Tasks.Task(Of Boolean)
+        Controlador_Movimento.TEF_Envio_Nota = Me
+        Return Controlador_Movimento.Iniciar_Pagamento_TEF()
+    End Function
+
+    ''' <summary>
+    ''' Waits for the card payment started to end (True when none was started); a payment that failed shows its reason
+    ''' on the balloon used and in a dialog.
+    ''' </summary>
+    Private Async Function Aguarda_Finalizar_TEF_Cartao_Credito_Pagamento_Moeda_Digital(Balao As JaltaRioBalaoAviso) As System.Threading.Tasks.Task(Of Boolean)
+        If Await Controlador_Movimento.Aguardar_Pagamento_TEF() Then Return True
+        Balao?.Exibir_Falha()
+        Exibir_Dialogo("Atenção", Controlador_Movimento.Mensagem_TEF, Retorna_Objeto_Foco_Aba_Atual(), False, Nothing)
+        Return False
+    End Function
+
+#End Region
+
 End Class

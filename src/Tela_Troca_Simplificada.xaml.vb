@@ -88,6 +88,33 @@ Public Class Tela_Troca_Simplificada : Inherits UserControl
 
 #End Region
 
+#Region " Confirmar e fechar "
+
+    ''' <summary>
+    ''' The shell's confirm button: the returns of the items given back are confirmed with the sale (their value
+    ''' counts in it and they are not offered again as pending ones) and the exchange closes.
+    ''' </summary>
+    Public Sub Confirma_Troca(sender As Object, e As System.Windows.RoutedEventArgs)
+        For Each Controlador_Entrada In Controlador_Movimento.Controladores_Entrada
+            Controlador_Entrada.Confirmado = Controlador_Entrada.Controlador_Itens.Lista_Sem_Excluidos.Count > 0
+        Next
+        Controlador_Movimento.Calcular_Valor_Produtos_Trocados()
+        Controlador_Movimento.Envia_Propriedade_Alterada("Valor_Total_Produtos_Trocados")
+        Controlador_Movimento.Envia_Propriedade_Alterada("Quantidade_Total_Produtos_Trocados")
+        Fecha_Tela(sender, e)
+    End Sub
+
+    ''' <summary>The shell's back button: the screen that hosts the exchange closes.</summary>
+    Public Sub Fecha_Tela(sender As Object, e As System.Windows.RoutedEventArgs)
+        Dim Tela As System.Windows.DependencyObject = Me
+        Do While Tela IsNot Nothing AndAlso Not TypeOf Tela Is Tela_Shell_Layouts_Saida
+            Tela = If(System.Windows.LogicalTreeHelper.GetParent(Tela), System.Windows.Media.VisualTreeHelper.GetParent(Tela))
+        Loop
+        S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(If(CType(Tela, System.Windows.UIElement), Me))
+    End Sub
+
+#End Region
+
 #Region " Eventos Botões "
 
     Private Sub B_Apagar_Item_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles B_Apagar_Item.Click

@@ -91,6 +91,61 @@ Partial Public Class Classe_Movimento
         Relatorio.Abrir1(New Relatorio_TEF(Texto_Comprovante(Comprovante)), True, False, Classe_Configuracao_Impressoras.Impressoes.TEF, Nothing, Nothing, "Comprovante TEF", False)
         Await Task.Yield()
     End Function
+
+    Private _Pagamento_TEF As Task(Of String)
+
+    ''' <summary>Why the last card payment (TEF) did not end.</summary>
+    Public Property Mensagem_TEF As String = ""
+
+    ''' <summary>The value of the sale received by card (the card slips of its receipt).</summary>
+    Public ReadOnly Property Valor_Cartoes_TEF As Decimal
+        Get
+            If _Controlador_Formas_Recebimento_Pagamento Is Nothing Then Return 0D
+            Dim Cartoes = _Controlador_Formas_Recebimento_Pagamento.Controlador_Cartoes.Lista_Formas_Contas
+            Return If(Cartoes Is Nothing, 0D, Cartoes.Sum(Function(C) C.Valor))
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Starts the card payment (TEF) of the value the sale receives by card, when the installation uses TEF
+    ''' (Gerenciador_TEF); True when it started.
+    ''' </summary>
+    Public Function Iniciar_Pagamento_TEF() As Task(Of Boolean)
+        _Pagamento_TEF = Nothing
+        Mensagem_TEF = ""
+        Dim Valor = Valor_Cartoes_TEF
+        If Linha Is Nothing OrElse Valor <= 0 OrElse Not Gerenciador_TEF.Utiliza_TEF() Then Return Task.FromResult(False)
+        Dim Identificacao = Linha.Ordem.ToString()
+        _Pagamento_TEF = Task.Run(Function() New Gerenciador_TEF().Pagar(Valor, Identificacao))
+        Return Task.FromResult(True)
+    End Function
+
+    ''' <summary>
+    ''' Waits for the card payment started (True at once when none was): once approved, the sale's screen
+    ''' (TEF_Envio_Nota) checks the stock, issues the note of the sale's model (65 NFC-e, 59 CF-e SAT) and prints the
+    ''' card receipt. False, with Mensagem_TEF, when the payment or the note failed.
+    ''' </summary>
+    Public Async Function Aguardar_Pagamento_TEF() As Task(Of Boolean)
+        Dim Pagamento = _Pagamento_TEF
+        _Pagamento_TEF = Nothing
+        If Pagamento Is Nothing Then Return True
+        Try
+            Dim Comprovante = Await Pagamento
+            If TEF_Envio_Nota Is Nothing Then
+                Await Imprimir_Comprovante(Comprovante)
+                Return True
+            End If
+            TEF_Envio_Nota.Verifica_Estoque_Movimento()
+            Dim Modelo = If(Linha.Modelo_Nota, "").Trim()
+            If Modelo = "65" AndAlso Not Await TEF_Envio_Nota.Enviar_NFCe() Then Throw New InvalidOperationException("A NFC-e da venda não foi emitida.")
+            If Modelo = "59" AndAlso Not Await TEF_Envio_Nota.Enviar_SAT() Then Throw New InvalidOperationException("O CF-e SAT da venda não foi emitido.")
+            Await TEF_Envio_Nota.Imprimir_Comprovante(Comprovante)
+            Return True
+        Catch ex As Exception
+            Mensagem_TEF = ex.Message
+            Return False
+        End Try
+    End Function
 #End Region
 
 #Region "Gravação"
