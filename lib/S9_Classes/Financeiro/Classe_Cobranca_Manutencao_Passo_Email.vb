@@ -69,11 +69,24 @@ Public Class Classe_Cobranca_Manutencao_Passo_Email
         End Set
     End Property
 
+    ''' <summary>The e-mail layouts of the collection and the server settings to choose from (read by Limpar_Dados).</summary>
+    Public Property Lista_Layouts As New List(Of Configuracoes_Email_Layout)
+    Public Property Lista_Configuracoes As New List(Of Configuracoes_Email)
+
+    ''' <summary>Back to an empty step, with the layouts and server settings read again (the first server chosen when none is).</summary>
     Public Overrides Sub Limpar_Dados()
         MyBase.Limpar_Dados()
         Email_Cliente = ""
         Confimou_Sem_Enviar = False
         Lista_Contatos_Cli_For = New ObservableCollection(Of Cli_For_Contatos)
+        Dim Codigo = Classe_Configuracoes_Email_Layout.Codigo_Tipo(Enumerador.Tipo_Tela_Email.Envio_Cobranca)
+        Using Contexto = Classe_Cobranca_Manutencao.Conectar()
+            Lista_Layouts = Contexto.Set(Of Configuracoes_Email_Layout)().AsNoTracking().Where(Function(L) L.Codigo_Configuracao = Codigo).OrderBy(Function(L) L.Nome_Configuracao).ToList()
+            Lista_Configuracoes = Contexto.Set(Of Configuracoes_Email)().AsNoTracking().OrderBy(Function(C) C.Ordem).ToList()
+        End Using
+        Envia_Propriedade_Alterada("Lista_Layouts")
+        Envia_Propriedade_Alterada("Lista_Configuracoes")
+        If Ordem_Configuracao_Email = 0 AndAlso Lista_Configuracoes.Count > 0 Then Ordem_Configuracao_Email = Lista_Configuracoes(0).Ordem
     End Sub
 
     ''' <summary>The customer's e-mail (the first of his contacts that has one).</summary>
