@@ -1,4 +1,5 @@
 Imports S9_Ambiente
+Imports S9_Classe_Dados
 
 ''' <summary>
 ''' The settings of the service order screens, kept as those of the sale screens under the service
@@ -187,4 +188,18 @@ Public Class Classe_Saida_Tela_Ordem_Servico_Configuracoes
             Gravar_Campo(value)
         End Set
     End Property
+    Private _Lista_Tabelas_Preco As List(Of Tabelas_Preco)
+
+    ''' <summary>The price tables (by name) the default tables of the order's products and services are chosen from.</summary>
+    Public ReadOnly Property Lista_Tabelas_Preco As List(Of Tabelas_Preco)
+        Get
+            If _Lista_Tabelas_Preco Is Nothing Then
+                Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+                    _Lista_Tabelas_Preco = Contexto.Set(Of Tabelas_Preco)().AsNoTracking().OrderBy(Function(T) T.Nome).ToList()
+                End Using
+            End If
+            Return _Lista_Tabelas_Preco
+        End Get
+    End Property
+
 End Class
