@@ -55,6 +55,22 @@ Public Class Classe_Contagem_Estoque
         End Get
     End Property
 
+    Private _Controlador_Filtro As Classe_Configuracoes_Filtros_Contagem_Estoque
+    ''' <summary>The filters of the counts search (the search panel's), read when first asked.</summary>
+    Public ReadOnly Property Controlador_Filtro As Classe_Configuracoes_Filtros_Contagem_Estoque
+        Get
+            If _Controlador_Filtro Is Nothing Then _Controlador_Filtro = New Classe_Configuracoes_Filtros_Contagem_Estoque
+            Return _Controlador_Filtro
+        End Get
+    End Property
+
+    ''' <summary>The employee filter of the search, as the search panel binds it.</summary>
+    Public ReadOnly Property Detalhe_Funcionario As Detalhes_Sub_Tabela(Of Funcionarios)
+        Get
+            Return Controlador_Filtro.Detalhe_Funcionario
+        End Get
+    End Property
+
     ''' <summary>The report of the count.</summary>
     Public ReadOnly Property Controlador_Relatorio As New Classe_Contagem_Estoque_Relatorio
 
@@ -95,6 +111,8 @@ Public Class Classe_Contagem_Estoque
         Dim E_Numero = Integer.TryParse(Texto, Numero)
         Dim Consulta = Contexto_Pesquisa.Set(Of Contagem_Estoque)().Where(Function(C) C.Ordem_Filial = Filial)
         If Texto <> "" Then Consulta = Consulta.Where(Function(C) C.Descricao.Contains(Texto) OrElse (E_Numero AndAlso C.Numero = Numero))
+        Dim Funcionario = Controlador_Filtro.Funcionario_Escolhido
+        If Funcionario <> 0 Then Consulta = Consulta.Where(Function(C) C.Ordem_Funcionario_Criacao = Funcionario)
         Return Consulta.OrderByDescending(Function(C) C.Numero)
     End Function
 
