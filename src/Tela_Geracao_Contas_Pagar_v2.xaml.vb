@@ -86,7 +86,7 @@ Public _
                                                                             New CustomerSupplierSearchFilterView,
                                                                             Ultimos_Acessados_Titulo:="Últimos Acessados",
                                                                             Versao_Shop:=Ambiente.Versao_Shop.Nao_Shop,
-                                                                            Filtro:=New S9_Classes.Classe_Cli_For(False,
+                                                                            Controlador:=New S9_Classes.Classe_Cli_For(False,
                                                                                                                   True,
                                                                                                                   JaltaRio_Funcoes.Ex_Enumeradores.Ler_Nome(_Tela_Enum)))
 
@@ -110,9 +110,7 @@ Public _
                                                    Texto_Inicial,
                                                    New Thickness(30, 25, 30, 25),
                                                    Retorno_Foco_Cancelamento,
-                                                   Botoes_Controle_Tela:=JaltaRioCabecalho.Botoes_Controle_Tela.Mostrar_Chanfro,
-                                                   Chanfrar:=True,
-                                                   Use_Banner_Editando:=True)
+                                                   Mostrar_Chanfro:=Botoes_Controle_Tela.Mostrar_Chanfro)
     End Sub
 
     Private Sub _Pesquisa_Fornecedor_Terminou_Pesquisa(ByVal Cancelado As Boolean,
@@ -176,7 +174,6 @@ Public _
                                               "Filiais - Busca",
                                               Cliente_Fornecedor_Codigo,
                                               Texto_Inicial:=Filial.Text,
-                                              Mascara:="",
                                               Margem_Tela_Selecao:=
                                                   New Thickness(200, 70, 200, 70),
                                               Acao_Obter_Foco:=Filial)
@@ -192,7 +189,6 @@ Public _
                                                        "Centros de Custos - Busca",
                                                        Descricao_Txt,
                                                        Texto_Inicial:=Centro_Custo_Fornecedor.Text,
-                                                       Mascara:="",
                                                        Margem_Tela_Selecao:=
                                                            New Thickness(200, 70, 200, 70),
                                                        Acao_Obter_Foco:=Centro_Custo_Fornecedor)
@@ -327,7 +323,7 @@ Public _
 
         ' When the supplier screen closes, focus returns to the supplier code field.
         AddHandler _Tela_Cliente.Fechou_Tela,
-            Sub(sender2, e2)
+            Sub()
                 Cliente_Fornecedor_Codigo.Focus()
             End Sub
 
