@@ -86,6 +86,9 @@ Partial Public Class UC_Movimento_Layout_Mercado_Cabecalho_Prod_Serv
 
     Private ReadOnly _Tela_Pai As Tela_Movimento_Layout_Saida_Mercado
 
+    ''' <summary>The sale's items, whose royalty items the header adds.</summary>
+    Private WithEvents Controlador As Classe_Movimento_Item_Saida_Tela_Saida
+
     ''' <summary>
     ''' The item header of the market layout: the movement screens' item header (product, quantity,
     ''' prices, lots and serials) over the layout's sale, with the sale screen's settings for
@@ -99,6 +102,7 @@ Partial Public Class UC_Movimento_Layout_Mercado_Cabecalho_Prod_Serv
                    Controlador_Movimento.Configuracoes_Movimento.UNIR_ITENS_DUPLICADOS And S9_Ambiente.Ambiente.Seguranca.Habilita_Corporate,
                    Cancelar_Tecla_Edicao_Rapida)
         _Tela_Pai = TryCast(Tela_Pai, Tela_Movimento_Layout_Saida_Mercado)
+        Controlador = Controlador_Movimento.Controlador_Itens
     End Sub
 
     Public ReadOnly Property Tela_Pai As Tela_Movimento_Layout_Saida_Mercado

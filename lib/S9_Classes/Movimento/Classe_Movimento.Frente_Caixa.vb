@@ -153,6 +153,15 @@ Partial Public Class Classe_Movimento
     Private _Crediario As Classe_Movimento_Crediario
     Private _Controlador_Entrada_Saida As Classe_Movimento_Entrada_Saida
     Private _Controlador_Log As Classe_Movimento_Log
+    Private _Controlador_Nota_Fiscal As Classe_Movimento_Nota_Fiscal
+
+    ''' <summary>The consumer note of the sale and its ticket.</summary>
+    Public ReadOnly Property Controlador_Nota_Fiscal As Classe_Movimento_Nota_Fiscal
+        Get
+            If _Controlador_Nota_Fiscal Is Nothing Then _Controlador_Nota_Fiscal = New Classe_Movimento_Nota_Fiscal(Me)
+            Return _Controlador_Nota_Fiscal
+        End Get
+    End Property
 
     ''' <summary>The loyalty points used and earned in the sale.</summary>
     Public ReadOnly Property Controlador_Fidelidade_Fiscal As Classe_Movimento_Fidelidade_Fiscal

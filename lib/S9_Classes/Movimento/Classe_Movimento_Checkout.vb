@@ -19,6 +19,13 @@ Public Class Classe_Movimento_Checkout
         _Controlador_Movimento = Controlador_Movimento
     End Sub
 
+    ''' <summary>Whether the checkout issues the sale's consumer note itself (the branch issues NFC-e): its ticket is made again when the stock is effected.</summary>
+    Public ReadOnly Property Fiscal_Integrado_v2 As Boolean
+        Get
+            Return Ambiente.Fiscal.Geral.Instancia.Emite_NFCe
+        End Get
+    End Property
+
     ''' <summary>Cleared when the screen must not free the movement on closing (it was held by another screen).</summary>
     Public Property Libera_Movimento As Boolean = True
 
