@@ -14,7 +14,19 @@ Public Class Classe_Movimento_Cotacao_Compra_Enviar_Email
     Public Sub New(Controlador_Cotacao As Classe_Movimento_Cotacao_Compra)
         _Controlador_Cotacao = Controlador_Cotacao
         Permissoes = New Permissoes_Email("Tela_Cotacao_Compra", If(Ambiente.Usuario_Atual.Instancia Is Nothing, 0, CInt(Ambiente.Usuario_Atual.Instancia.Ordem)))
+        Dim Codigo = Classe_Configuracoes_Email_Layout.Codigo_Tipo(Enumerador.Tipo_Tela_Email.Cotacao_Compra)
+        Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+            Lista_Layouts = Contexto.Set(Of Configuracoes_Email_Layout)().AsNoTracking().Where(Function(L) L.Codigo_Configuracao = Codigo).OrderBy(Function(L) L.Nome_Configuracao).ToList()
+            Lista_Configuracoes = Contexto.Set(Of Configuracoes_Email)().AsNoTracking().OrderBy(Function(C) C.Ordem).ToList()
+            Dim Padrao = Classe_Configuracoes_Email_Layout.Layout_Ou_Padrao(Contexto, 0, Enumerador.Tipo_Tela_Email.Cotacao_Compra)
+            If Padrao IsNot Nothing Then Ordem_Configuracao_Email_Layout = Padrao.Ordem
+        End Using
+        If Lista_Configuracoes.Count > 0 Then Ordem_Configuracao_Email = Lista_Configuracoes(0).Ordem
     End Sub
+
+    ''' <summary>The layouts of the quotation e-mails and the server settings to choose from (the default layout and the first server chosen).</summary>
+    Public Property Lista_Layouts As List(Of Configuracoes_Email_Layout)
+    Public Property Lista_Configuracoes As List(Of Configuracoes_Email)
 
     ''' <summary>What the employee may do with the quotation's e-mails.</summary>
     Public Property Permissoes As Permissoes_Email
