@@ -101,6 +101,53 @@ Public Class JaltaRioDataGrid
         End Set
     End Property
 
+    ''' <summary>How rows and columns appear when shown: this grid shows them at once (None), with no transition.</summary>
+    Public Enum Estilo_Transicao
+        None
+    End Enum
+
+    Public Shared ReadOnly ColumnTransitionStyleProperty As DependencyProperty = DependencyProperty.Register("ColumnTransitionStyle", GetType(Estilo_Transicao), GetType(JaltaRioDataGrid), New PropertyMetadata(Estilo_Transicao.None))
+
+    Public Property ColumnTransitionStyle As Estilo_Transicao
+        Get
+            Return CType(GetValue(ColumnTransitionStyleProperty), Estilo_Transicao)
+        End Get
+        Set(value As Estilo_Transicao)
+            SetValue(ColumnTransitionStyleProperty, value)
+        End Set
+    End Property
+
+    Public Shared ReadOnly RowTransitionStyleProperty As DependencyProperty = DependencyProperty.Register("RowTransitionStyle", GetType(Estilo_Transicao), GetType(JaltaRioDataGrid), New PropertyMetadata(Estilo_Transicao.None))
+
+    Public Property RowTransitionStyle As Estilo_Transicao
+        Get
+            Return CType(GetValue(RowTransitionStyleProperty), Estilo_Transicao)
+        End Get
+        Set(value As Estilo_Transicao)
+            SetValue(RowTransitionStyleProperty, value)
+        End Set
+    End Property
+
+    Public Shared ReadOnly IsContextMenuEnabledProperty As DependencyProperty = DependencyProperty.Register("IsContextMenuEnabled", GetType(Boolean), GetType(JaltaRioDataGrid), New PropertyMetadata(True))
+
+    ''' <summary>False: the grid's context menu does not open (the column headers' menu still does).</summary>
+    Public Property IsContextMenuEnabled As Boolean
+        Get
+            Return CBool(GetValue(IsContextMenuEnabledProperty))
+        End Get
+        Set(value As Boolean)
+            SetValue(IsContextMenuEnabledProperty, value)
+        End Set
+    End Property
+
+    Protected Overrides Sub OnContextMenuOpening(e As ContextMenuEventArgs)
+        If Not IsContextMenuEnabled Then
+            e.Handled = True
+            Exit Sub
+        End If
+        MyBase.OnContextMenuOpening(e)
+    End Sub
+
     Public Shared ReadOnly ItensSourceProperty As DependencyProperty = DependencyProperty.Register("ItensSource", GetType(IEnumerable), GetType(JaltaRioDataGrid), New PropertyMetadata(Nothing, AddressOf Propriedade_Alterada))
 
     Public Property ItensSource As IEnumerable
