@@ -238,7 +238,7 @@ Partial Public Class Tela_Conta_Caderno_Lancamento_Buscas
                                                                           New String() {"Busca_Simples_CliFor", "Busca_Media_CliFor", "Busca_Completa_CliFor"},
                                                                           "Estilo_Expander_Busca_Financeiro",
                                                                           "Estilo_Borda_Externa_Financeiro",
-                                                                          "Nome", New CustomerSupplierSearchFilterView, Pesquisa_Feita:=New Classe_Cli_For(False, False))
+                                                                          "Nome", New CustomerSupplierSearchFilterView, Controlador:=New Classe_Cli_For(False, False))
 
             ' Pesquisar_Fotos is set here from the initial layout and again on each template
             ' change, so photos are searched only while the complete layout is active.
@@ -340,8 +340,8 @@ Partial Public Class Tela_Conta_Caderno_Lancamento_Buscas
                                                                                             "Estilo_Borda_Externa_Financeiro",
                                                                                             "Nome",
                                                                                             New Tela_Funcionarios_Busca_Filtro,
-                                                                                            Pesquisa_Feita:=New Classe_Funcionarios(False, False),
-                                                                                            versao:=Ambiente.Versao_Shop.TCI_ERP)
+                                                                                            Controlador:=New Classe_Funcionarios(False, False),
+                                                                                            Versao_Shop:=Ambiente.Versao_Shop.TCI_ERP)
 
             'Escutando evento
             AddHandler _Pesquisa_Vendedor.Alterou_Template, AddressOf AtualizarPesquisaFotosVendedor
