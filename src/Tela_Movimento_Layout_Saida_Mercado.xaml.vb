@@ -9,7 +9,6 @@ Imports Xceed.Wpf.AvalonDock.Layout
 Imports System.Windows.Markup
 Imports S9_Email
 
-<Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     Inherits JaltaRioControls.JaltaRioTela_Acoplavel
     Implements System.ComponentModel.INotifyPropertyChanged, ITela_Edicao_Local, ITela_Movimento, ITela_Pai_Menu_Fiscal, S9_Classes.ITEF_Envio_Nota, System.Windows.Markup.IComponentConnector
