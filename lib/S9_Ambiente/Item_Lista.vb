@@ -20,4 +20,9 @@ Public Class Item_Lista
         Return Lista
     End Function
 
+    ''' <summary>The text shown.</summary>
+    Public Overrides Function ToString() As String
+        Return Descricao
+    End Function
+
 End Class

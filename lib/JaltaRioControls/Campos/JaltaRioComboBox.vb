@@ -101,6 +101,11 @@ Public Class JaltaRioComboBox
         Lista.ItemsSource = JaltaRio_Funcoes.Ex_Enumeradores.Listar(Of Object)(Tipo)
     End Sub
 
+    ''' <summary>The entries given in Lista are the entries offered.</summary>
+    Private Shared Sub Lista_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        CType(d, JaltaRioComboBox).ItemsSource = TryCast(e.NewValue, System.Collections.IEnumerable)
+    End Sub
+
     Private Shared Sub Valor_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
         Dim Lista As JaltaRioComboBox = CType(d, JaltaRioComboBox)
         If Not Equals(Lista.SelectedValue, e.NewValue) Then Lista.SelectedValue = e.NewValue
@@ -182,7 +187,7 @@ Public Class JaltaRioComboBox
         End Set
     End Property
 
-    Public Shared ReadOnly ListaProperty As DependencyProperty = DependencyProperty.Register("Lista", GetType(Object), GetType(JaltaRioComboBox))
+    Public Shared ReadOnly ListaProperty As DependencyProperty = DependencyProperty.Register("Lista", GetType(Object), GetType(JaltaRioComboBox), New PropertyMetadata(Nothing, AddressOf Lista_Mudou))
     Public Property Lista As Object
         Get
             Return CType(GetValue(ListaProperty), Object)
