@@ -34,7 +34,8 @@ Public Class Menu_3_Principal
         End If
 
         Montar_Menu()
-        ' The notice board (CountSearchScreen) opens here first, docked under Escritório, once it is in the build.
+        ' The notice board opens first, docked under Escritório.
+        Abrir(Menu_Principal.Escritorio, "Quadro de Avisos", "Quadro_Avisos", Function() New CountSearchScreen)
     End Sub
 
     ''' <summary>
@@ -46,6 +47,15 @@ Public Class Menu_3_Principal
         Menu_Principal.Movimento.Items.Add(SubMenu_Movimento_Encomendas_Encomendas)
         Menu_Principal.Cadastros.Items.Add(SubMenu_Cad_ProdServ)
         Menu_Principal.Cadastros.Items.Add(SubMenu_Cad_Relatorios_CliFor_Cred_Cli)
+        Entrada(Menu_Principal.Escritorio, "Quadro de Avisos", "Quadro_Avisos", Function() New CountSearchScreen)
+        Entrada(Menu_Principal.Movimento, "Saídas", "Saidas", Function() New Tela_Movimento_Saida)
+        Entrada(SubMenu_Movimento_Entradas, "Entradas", "Entradas", Function() New Tela_Movimento_Entrada)
+        Entrada(SubMenu_Movimento_Encomendas_Encomendas, "Encomendas", "Encomendas", Function() New Tela_Movimento_Encomendas)
+        Entrada(Menu_Principal.Movimento, "Transferência entre Filiais - Busca", "Transferencia_Filiais", Function() New Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Movimento, S9_Classe_Dados.Movimento_Transferencia_Detalhes, S9_Classes.Classe_Saida_Tela_Transferencia, Tela_Transferencia_Entre_Filiais)("Transferência entre Filiais - Busca", {"Busca_Simples_Transferencia_Filiais", "Busca_Completa_Transferencia_Filiais"}, "Estilo_Expander_Busca_Movimento", "Estilo_Borda_Externa_Movimento", "Nome", New Tela_Transferencia_Entre_Filiais_Busca_Filtro_Completo(), Nothing, Nothing, False, False, New Tela_Transferencia_Entre_Filiais_Busca_Filtro_Simples(), "", "Últimos Acessados", Nothing, True, Nothing, False, Ambiente.Versao_Shop.Todas, New S9_Classes.Classe_Saida_Tela_Transferencia(False), Nothing, Nothing, "Movimento_Transferencia", Nothing))
+        Entrada(Menu_Principal.Movimento, "Contas a Pagar e Receber", "Contas_Pagar_Receber", Function() New AccountEntryScreen)
+        Entrada(Menu_Principal.Movimento, "Movimento de Caixa", "Caixa_Movimento", Function() New Tela_Caixa_Movimento_v2)
+        Entrada(Menu_Principal.Movimento, "Crédito de Clientes e Fornecedores", "Credito_Cli_For", Function() New DockedScreen)
+        Entrada(SubMenu_Cad_ProdServ, "Produtos e Serviços - Busca", "Prod_Serv", Function() New Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Prod_Serv, S9_Classe_Dados.Prod_Serv_Busca, S9_Classes.Classe_ProdServ, Tela_ProdServ)("Produtos - Busca", {"Busca_Simples_ProdServ", "Busca_Media_ProdServ", "Busca_Completa_ProdServ"}, "Estilo_Expander_Busca_Movimento", "Estilo_Borda_Externa_Movimento", "Nome", New Tela_ProdServ_Busca_Filtro, Nothing, Nothing, False, False, New UC_ProdServ_Filtro_Texto_Adicional, "", "Últimos Acessados", Nothing, True, Nothing, False, Ambiente.Versao_Shop.Todos, New S9_Classes.Classe_ProdServ(False, False), Nothing, Nothing, "", Nothing))
         Entrada(Menu_Principal.Cadastros, "Cidades", "Cidades", Function() New Tela_Cidades)
         Entrada(Menu_Principal.Cadastros, "Cotações", "Cotacoes", Function() New Tela_Cotacoes)
         Entrada(Menu_Principal.Cadastros, "Tabelas de Preço - Busca", "Configurar_Tabelas_Precos", Function() New Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Tabelas_Preco, S9_Classe_Dados.Tabelas_Preco, S9_Classes.Classe_Tabelas_Preco, Tela_Configura_Preco)("Tabelas de Preço - Busca", {"Busca_Simples"}, "", "Estilo_Borda_Externa_Cadastro", "Nome", Nothing, Nothing, Nothing, False, False, Nothing, "", "Últimos Acessados", Nothing, True, Nothing, False, Ambiente.Versao_Shop.Todas))

@@ -140,6 +140,18 @@ Public Class JaltaRioDataGrid
         End Set
     End Property
 
+    Public Shared ReadOnly JaltaRio_Forcar_Ignore_AutomaticProperty As DependencyProperty = DependencyProperty.Register("JaltaRio_Forcar_Ignore_Automatic", GetType(Boolean), GetType(JaltaRioDataGrid), New PropertyMetadata(False))
+
+    ''' <summary>Set by the grids' styles (False in the lot register's); no part of the grid reads it.</summary>
+    Public Property JaltaRio_Forcar_Ignore_Automatic As Boolean
+        Get
+            Return CBool(GetValue(JaltaRio_Forcar_Ignore_AutomaticProperty))
+        End Get
+        Set(value As Boolean)
+            SetValue(JaltaRio_Forcar_Ignore_AutomaticProperty, value)
+        End Set
+    End Property
+
     Protected Overrides Sub OnContextMenuOpening(e As ContextMenuEventArgs)
         If Not IsContextMenuEnabled Then
             e.Handled = True
