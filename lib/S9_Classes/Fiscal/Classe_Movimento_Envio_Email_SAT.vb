@@ -10,7 +10,13 @@ Imports S9_Classe_Dados
 ''' Link_Email) and the sending of the CF-e's XML. Enviou, Foi_Cancelado and Mensagem_Erro tell how the last sending went.
 ''' </summary>
 Public Class Classe_Movimento_Envio_Email_SAT
-    Inherits BindableBase
+    Inherits Classe_Envio_Email_Escolhas
+
+    Protected Overrides ReadOnly Property Tipo_Layout_Email As Enumerador.Tipo_Tela_Email
+        Get
+            Return Enumerador.Tipo_Tela_Email.SAT
+        End Get
+    End Property
 
     Private ReadOnly _Controlador_SAT As Classe_Movimento_SAT
     Private _Lista_Contatos_Cli_For As ObservableCollection(Of Cli_For_Contatos)
@@ -25,64 +31,6 @@ Public Class Classe_Movimento_Envio_Email_SAT
     Public ReadOnly Property Controlador_SAT As Classe_Movimento_SAT
         Get
             Return _Controlador_SAT
-        End Get
-    End Property
-
-    Private _Ordem_Configuracao_Email As Integer
-    ''' <summary>The e-mail server settings the CF-e goes with (0: the first there is).</summary>
-    Public Property Ordem_Configuracao_Email As Integer
-        Get
-            Return _Ordem_Configuracao_Email
-        End Get
-        Set(value As Integer)
-            _Ordem_Configuracao_Email = value
-            If value <> 0 AndAlso _Lista_Configuracoes_Email IsNot Nothing AndAlso Not _Lista_Configuracoes_Email.Any(Function(L) L.Ordem = value) Then
-                _Lista_Configuracoes_Email = Nothing
-                Envia_Propriedade_Alterada("Lista_Configuracoes_Email")
-            End If
-            Envia_Propriedade_Alterada("Ordem_Configuracao_Email")
-        End Set
-    End Property
-
-    Private _Ordem_Configuracao_Email_Layout As Integer
-    ''' <summary>The layout of the e-mail (0: the default SAT layout).</summary>
-    Public Property Ordem_Configuracao_Email_Layout As Integer
-        Get
-            Return _Ordem_Configuracao_Email_Layout
-        End Get
-        Set(value As Integer)
-            _Ordem_Configuracao_Email_Layout = value
-            If value <> 0 AndAlso _Lista_Layouts_Email IsNot Nothing AndAlso Not _Lista_Layouts_Email.Any(Function(L) L.Ordem = value) Then
-                _Lista_Layouts_Email = Nothing
-                Envia_Propriedade_Alterada("Lista_Layouts_Email")
-            End If
-            Envia_Propriedade_Alterada("Ordem_Configuracao_Email_Layout")
-        End Set
-    End Property
-
-    Private _Lista_Configuracoes_Email As List(Of Configuracoes_Email)
-    ''' <summary>The server settings registered, by name, as the panel's list offers them (read again when one is added).</summary>
-    Public ReadOnly Property Lista_Configuracoes_Email As List(Of Configuracoes_Email)
-        Get
-            If _Lista_Configuracoes_Email Is Nothing Then
-                Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
-                    _Lista_Configuracoes_Email = Classe_Configuracoes_Email.Configuracoes_Por_Nome(Contexto)
-                End Using
-            End If
-            Return _Lista_Configuracoes_Email
-        End Get
-    End Property
-
-    Private _Lista_Layouts_Email As List(Of Configuracoes_Email_Layout)
-    ''' <summary>The layouts of the e-mail's kind, by name, as the panel's list offers them (read again when one is added).</summary>
-    Public ReadOnly Property Lista_Layouts_Email As List(Of Configuracoes_Email_Layout)
-        Get
-            If _Lista_Layouts_Email Is Nothing Then
-                Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
-                    _Lista_Layouts_Email = Classe_Configuracoes_Email_Layout.Layouts_Do_Tipo(Contexto, Enumerador.Tipo_Tela_Email.SAT)
-                End Using
-            End If
-            Return _Lista_Layouts_Email
         End Get
     End Property
 

@@ -14,16 +14,12 @@ Imports S9_Excecao.Excecoes.Validacao
 ''' Enviar_Email_Ticket the ticket in the print layout chosen as a PDF.
 ''' </summary>
 Public Class Classe_Movimento_Envio_Email
-    Inherits BindableBase
+    Inherits Classe_Envio_Email_Escolhas
 
     Private ReadOnly _Controlador_Movimento As Classe_Movimento
     Private ReadOnly _Imprimindo_Pdf As Boolean
     Private _Controlador_Layout_Configuravel As Classe_Layout_Impressao
     Private _Lista_Contatos_Cli_For As ObservableCollection(Of Cli_For_Contatos)
-    Private _Lista_Configuracoes_Email As List(Of Configuracoes_Email)
-    Private _Lista_Layouts_Email As List(Of Configuracoes_Email_Layout)
-    Private _Ordem_Configuracao_Email As Integer
-    Private _Ordem_Configuracao_Email_Layout As Integer
     Private _Ordem_Layout_Ticket As Integer
     Private _Emails As String = ""
 
@@ -56,6 +52,12 @@ Public Class Classe_Movimento_Envio_Email
         End Get
     End Property
 
+    Protected Overrides ReadOnly Property Tipo_Layout_Email As Enumerador.Tipo_Tela_Email
+        Get
+            Return Tipo
+        End Get
+    End Property
+
     ''' <summary>The print layouts the ticket can be made with (its list is searched by the panel).</summary>
     Public ReadOnly Property Controlador_Layout_Configuravel As Classe_Layout_Impressao
         Get
@@ -76,46 +78,6 @@ Public Class Classe_Movimento_Envio_Email
 
 #Region "Servidor e layout"
 
-    ''' <summary>The e-mail server settings registered, by name (read again when one is added).</summary>
-    Public ReadOnly Property Lista_Configuracoes_Email As List(Of Configuracoes_Email)
-        Get
-            If _Lista_Configuracoes_Email Is Nothing Then
-                Using Contexto = Conectar()
-                    _Lista_Configuracoes_Email = Classe_Configuracoes_Email.Configuracoes_Por_Nome(Contexto)
-                End Using
-            End If
-            Return _Lista_Configuracoes_Email
-        End Get
-    End Property
-
-    ''' <summary>The layouts of the kind of e-mail, by name (read again when one is added).</summary>
-    Public ReadOnly Property Lista_Layouts_Email As List(Of Configuracoes_Email_Layout)
-        Get
-            If _Lista_Layouts_Email Is Nothing Then
-                Using Contexto = Conectar()
-                    _Lista_Layouts_Email = Classe_Configuracoes_Email_Layout.Layouts_Do_Tipo(Contexto, Tipo)
-                End Using
-            End If
-            Return _Lista_Layouts_Email
-        End Get
-    End Property
-
-    ''' <summary>The server settings the e-mail goes with (0: the first there is).</summary>
-    Public Property Ordem_Configuracao_Email As Integer
-        Get
-            Return _Ordem_Configuracao_Email
-        End Get
-        Set(value As Integer)
-            _Ordem_Configuracao_Email = value
-            If value <> 0 AndAlso _Lista_Configuracoes_Email IsNot Nothing AndAlso Not _Lista_Configuracoes_Email.Any(Function(C) C.Ordem = value) Then
-                _Lista_Configuracoes_Email = Nothing
-                Envia_Propriedade_Alterada("Lista_Configuracoes_Email")
-            End If
-            Envia_Propriedade_Alterada("Ordem_Configuracao_Email")
-            Envia_Propriedade_Alterada("Configuracao_Email")
-        End Set
-    End Property
-
     ''' <summary>The server settings chosen in the list (Nothing: none chosen).</summary>
     Public Property Configuracao_Email As Configuracoes_Email
         Get
@@ -123,22 +85,6 @@ Public Class Classe_Movimento_Envio_Email
         End Get
         Set(value As Configuracoes_Email)
             Ordem_Configuracao_Email = If(value Is Nothing, 0, value.Ordem)
-        End Set
-    End Property
-
-    ''' <summary>The layout of the e-mail (0: the kind's default).</summary>
-    Public Property Ordem_Configuracao_Email_Layout As Integer
-        Get
-            Return _Ordem_Configuracao_Email_Layout
-        End Get
-        Set(value As Integer)
-            _Ordem_Configuracao_Email_Layout = value
-            If value <> 0 AndAlso _Lista_Layouts_Email IsNot Nothing AndAlso Not _Lista_Layouts_Email.Any(Function(L) L.Ordem = value) Then
-                _Lista_Layouts_Email = Nothing
-                Envia_Propriedade_Alterada("Lista_Layouts_Email")
-            End If
-            Envia_Propriedade_Alterada("Ordem_Configuracao_Email_Layout")
-            Envia_Propriedade_Alterada("Configuracao_Email_Layout")
         End Set
     End Property
 
