@@ -136,7 +136,7 @@ Public Class Tela_Movimento_Ordem_Servico_Manutencao_Informar_Entrega
             ' ========================================================================================================
             ' 2019-09-26
             ' Liberado o faturamento do lote atrelado à data de entrega da ordem de serviço
-            Tela_Pai.Controlador.Controlador_Ordem_Servico.MSSQL_Atualizar_Ordens_Liberar_Faturar()
+            Tela_Pai.Controlador.Controlador_Movimento_Ordem_Servico.MSSQL_Atualizar_Ordens_Liberar_Faturar()
             ' ========================================================================================================
 
             Tela_Pai.Remove_Tela_Informar_Entrega_OS()

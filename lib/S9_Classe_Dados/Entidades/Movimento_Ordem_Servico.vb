@@ -216,6 +216,17 @@ Public Class Movimento_Ordem_Servico
         End Set
     End Property
 
+    Private _Liberado_Faturar As Boolean
+    ''' <summary>The order was released for billing with the batch of its delivery date.</summary>
+    Public Property Liberado_Faturar As Boolean
+        Get
+            Return _Liberado_Faturar
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Liberado_Faturar, value)
+        End Set
+    End Property
+
     Private _Valor_Orcamento As Decimal
     Public Property Valor_Orcamento As Decimal
         Get

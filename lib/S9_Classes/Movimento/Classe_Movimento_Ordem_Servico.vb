@@ -124,6 +124,23 @@ Public Class Classe_Movimento_Ordem_Servico
     End Property
 
     ''' <summary>Writes the order's data tied to the movement given.</summary>
+    ''' <summary>
+    ''' Releases for billing the batch the order's delivery belongs to: the orders delivered on the same date as this
+    ''' one (Entregue_Data) that are not released yet are marked Liberado_Faturar.
+    ''' </summary>
+    Public Sub MSSQL_Atualizar_Ordens_Liberar_Faturar()
+        If Linha Is Nothing OrElse Not Linha.Entregue_Data.HasValue Then Exit Sub
+        Dim Inicio = Linha.Entregue_Data.Value.Date
+        Dim Fim = Inicio.AddDays(1)
+        Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+            For Each OS In Contexto.Set(Of Movimento_Ordem_Servico)().Where(Function(O) Not O.Liberado_Faturar AndAlso O.Entregue_Data >= Inicio AndAlso O.Entregue_Data < Fim).ToList()
+                OS.Liberado_Faturar = True
+            Next
+            Contexto.SaveChanges()
+        End Using
+        Linha.Liberado_Faturar = True
+    End Sub
+
     Public Overloads Sub Gravar_Linha(Ordem_Movimento As Integer)
         Linha.Ordem_Movimento = Ordem_Movimento
         Gravar_Linha()
