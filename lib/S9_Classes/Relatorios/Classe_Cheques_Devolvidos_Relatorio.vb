@@ -25,15 +25,12 @@ Public Class Classe_Cheques_Devolvidos_Relatorio
     Public ReadOnly Property Lista_Ordem As String() = {Por_Cliente, Por_Data}
     Public Property Ordem As String = Por_Cliente
 
-    Private Shared Function Chave(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return CInt(If(Detalhe.Valor_Salvar, 0))
-    End Function
 
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
         Dim Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber)
         Dim Em_Aberto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
         Dim Devolvido = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Devolvido)
-        Dim Filial = Chave(Detalhe_Filial), Caixa = Chave(Detalhe_Caixa), Cliente = Chave(Detalhe_Cli_For)
+        Dim Filial = Chave_Filtro(Detalhe_Filial), Caixa = Chave_Filtro(Detalhe_Caixa), Cliente = Chave_Filtro(Detalhe_Cli_For)
         Dim Consulta = From R In Contexto_Pesquisa.Set(Of Financeiro_Contas)()
                        Join C In Contexto_Pesquisa.Set(Of Financeiro_Contas)() On R.Ordem_Financeiro_Relacao Equals C.Ordem
                        Join P In Contexto_Pesquisa.Set(Of Cli_For)() On R.Ordem_Cli_For Equals P.Ordem

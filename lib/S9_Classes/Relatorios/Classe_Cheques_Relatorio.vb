@@ -40,17 +40,14 @@ Public Class Classe_Cheques_Relatorio
     ''' <summary>The cheques read by the last search, by group and issue.</summary>
     Public Property Lista As New List(Of Linha_Cheque_Relatorio)
 
-    Private Shared Function Chave(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return CInt(If(Detalhe.Valor_Salvar, 0))
-    End Function
 
     ''' <summary>Dates and branch required; the grouping other than by customer and the cash register refused (Campo_Corporate) outside the Corporate edition.</summary>
     Private Sub Validar()
         Validar_Periodo()
-        If Chave(Detalhe_Filial) = 0 Then Throw New Campo_Obrigatorio_Branco("Filial", "O campo 'Filial' deve ser preenchido.")
+        If Chave_Filtro(Detalhe_Filial) = 0 Then Throw New Campo_Obrigatorio_Branco("Filial", "O campo 'Filial' deve ser preenchido.")
         If Not Ambiente.Seguranca.Habilita_Corporate Then
             If Agrupamento <> Agrupamentos.Cliente Then Throw New Campo_Corporate("Agrupamento", Ambiente.Sistema.Mensagem_Padrao_Para_Corporate)
-            If Chave(Detalhe_Caixa) <> 0 Then Throw New Campo_Corporate("Caixa", Ambiente.Sistema.Mensagem_Padrao_Para_Corporate)
+            If Chave_Filtro(Detalhe_Caixa) <> 0 Then Throw New Campo_Corporate("Caixa", Ambiente.Sistema.Mensagem_Padrao_Para_Corporate)
         End If
     End Sub
 
@@ -62,7 +59,7 @@ Public Class Classe_Cheques_Relatorio
             Dim Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber)
             Dim Cheques = {Tipos_Conta.Cheque, Tipos_Conta.Cheque_Pre, Tipos_Conta.Cheque_A_Vista, Tipos_Conta.Cheque_Prazo}.Select(Function(T) Classe_Financeiro_Contas_Filtros_v2.Codigo(T)).ToList()
             Dim Inicio = Data_Inicial.Value.Date, Fim = Data_Final.Value.Date.AddDays(1)
-            Dim Filial = Chave(Detalhe_Filial), Caixa = Chave(Detalhe_Caixa), Vendedor = Chave(Detalhe_Vendedor), Cliente = Chave(Detalhe_Cli_For)
+            Dim Filial = Chave_Filtro(Detalhe_Filial), Caixa = Chave_Filtro(Detalhe_Caixa), Vendedor = Chave_Filtro(Detalhe_Vendedor), Cliente = Chave_Filtro(Detalhe_Cli_For)
             Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
                 Dim Lidos = (From C In Contexto.Set(Of Financeiro_Contas)().AsNoTracking()
                              Join P In Contexto.Set(Of Cli_For)() On C.Ordem_Cli_For Equals P.Ordem

@@ -60,9 +60,6 @@ Public Class Classe_Cli_For_Contato_Relatorio
     ''' <summary>The contacts read by the last search, by customer and date.</summary>
     Public Property Lista As New List(Of Linha_Contato_Efetuado)
 
-    Private Shared Function Chave(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return CInt(If(Detalhe.Valor_Salvar, 0))
-    End Function
 
     ''' <summary>Both dates required and the final one not before the initial one.</summary>
     Private Sub Validar()
@@ -79,7 +76,7 @@ Public Class Classe_Cli_For_Contato_Relatorio
         Dim Erro As Exception = Nothing
         Try
             Dim Inicio = Data_Inicio_Contato.Value.Date, Fim = Data_Final_Contato.Value.Date.AddDays(1)
-            Dim Cliente = Chave(Detalhe_Cli_For), Funcionario = Chave(Detalhe_Contato_Efetuado), Tipo = Chave(Detalhe_Tipo)
+            Dim Cliente = Chave_Filtro(Detalhe_Cli_For), Funcionario = Chave_Filtro(Detalhe_Contato_Efetuado), Tipo = Chave_Filtro(Detalhe_Tipo)
             Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
                 Dim Contatos = (From C In Contexto.Set(Of View_Contatos_Efetuados_Tipo)().AsNoTracking()
                                 Join P In Contexto.Set(Of Cli_For)() On C.Ordem_Cli_For Equals P.Ordem

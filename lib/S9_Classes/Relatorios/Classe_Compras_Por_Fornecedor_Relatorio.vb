@@ -39,9 +39,6 @@ Public Class Classe_Compras_Por_Fornecedor_Relatorio
     ''' <summary>The purchases read by the last search, by supplier and date.</summary>
     Public Property Lista As New List(Of Linha_Compra_Fornecedor)
 
-    Private Shared Function Chave(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return CInt(If(Detalhe.Valor_Salvar, 0))
-    End Function
 
     ''' <summary>Dates required; the product filters refused (Campo_Corporate) unless the licence grants the Corporate edition.</summary>
     Private Sub Validar()
@@ -51,7 +48,7 @@ Public Class Classe_Compras_Por_Fornecedor_Relatorio
                             Tuple.Create(CType(Detalhe_Grupo, Detalhes_Sub_Tabela), "Grupo"), Tuple.Create(CType(Detalhe_Familia, Detalhes_Sub_Tabela), "Familia"),
                             Tuple.Create(CType(Detalhe_Fabricante, Detalhes_Sub_Tabela), "Fabricante"), Tuple.Create(CType(Detalhe_Pesquisa1, Detalhes_Sub_Tabela), "Pesquisa"),
                             Tuple.Create(CType(Detalhe_Pesquisa2, Detalhes_Sub_Tabela), "Pesquisa2"), Tuple.Create(CType(Detalhe_Pesquisa3, Detalhes_Sub_Tabela), "Pesquisa3")}
-            If Chave(Filtro.Item1) <> 0 Then Throw New Campo_Corporate(Filtro.Item2, Ambiente.Sistema.Mensagem_Padrao_Para_Corporate)
+            If Chave_Filtro(Filtro.Item1) <> 0 Then Throw New Campo_Corporate(Filtro.Item2, Ambiente.Sistema.Mensagem_Padrao_Para_Corporate)
         Next
     End Sub
 
@@ -62,9 +59,9 @@ Public Class Classe_Compras_Por_Fornecedor_Relatorio
         Try
             Dim Entrada = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada))
             Dim Inicio = Data_Inicial.Value.Date, Fim = Data_Final.Value.Date.AddDays(1)
-            Dim Filial = Chave(Detalhe_Filial), Fornecedor = Chave(Detalhe_Fornecedor)
-            Dim Classe = Chave(Detalhe_Classe), Subclasse = Chave(Detalhe_SubClasse), Grupo = Chave(Detalhe_Grupo), Familia = Chave(Detalhe_Familia)
-            Dim Fabricante = Chave(Detalhe_Fabricante), P1 = Chave(Detalhe_Pesquisa1), P2 = Chave(Detalhe_Pesquisa2), P3 = Chave(Detalhe_Pesquisa3)
+            Dim Filial = Chave_Filtro(Detalhe_Filial), Fornecedor = Chave_Filtro(Detalhe_Fornecedor)
+            Dim Classe = Chave_Filtro(Detalhe_Classe), Subclasse = Chave_Filtro(Detalhe_SubClasse), Grupo = Chave_Filtro(Detalhe_Grupo), Familia = Chave_Filtro(Detalhe_Familia)
+            Dim Fabricante = Chave_Filtro(Detalhe_Fabricante), P1 = Chave_Filtro(Detalhe_Pesquisa1), P2 = Chave_Filtro(Detalhe_Pesquisa2), P3 = Chave_Filtro(Detalhe_Pesquisa3)
             Dim Por_Produto = Classe <> 0 OrElse Subclasse <> 0 OrElse Grupo <> 0 OrElse Familia <> 0 OrElse Fabricante <> 0 OrElse P1 <> 0 OrElse P2 <> 0 OrElse P3 <> 0
             Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
                 Dim Produtos = Contexto.Set(Of Prod_Serv)().Where(Function(P) (Classe = 0 OrElse P.Ordem_Classe = Classe) AndAlso (Subclasse = 0 OrElse P.Ordem_Subclasse = Subclasse) AndAlso

@@ -19,9 +19,6 @@ Public Class Classe_Credito_Cliente_Relatorio
     ''' <summary>The lines read by the last search.</summary>
     Public Property Linhas As New List(Of Linha_Credito_Cliente)
 
-    Private Shared Function Chave(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return If(Detalhe.Valor_Salvar Is Nothing OrElse Not IsNumeric(Detalhe.Valor_Salvar), 0, CInt(Detalhe.Valor_Salvar))
-    End Function
 
     ''' <summary>The kind of account the credits of the report made: to pay for customers' credits, to receive for suppliers'.</summary>
     Public Shared Function Tipo_Conta(Tela As Tela_De_Origem) As Pagar_Receber
@@ -39,7 +36,7 @@ Public Class Classe_Credito_Cliente_Relatorio
     ''' <summary>Validates the period and reads the credits.</summary>
     Public Sub Pesquisar_Saldos_Credito()
         Validar_Periodo()
-        Dim Filial = Chave(Detalhe_Filial), Cliente = Chave(Detalhe_Cliente)
+        Dim Filial = Chave_Filtro(Detalhe_Filial), Cliente = Chave_Filtro(Detalhe_Cliente)
         Dim Tipo = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipo_Conta(Tela_Relatorio))
         Dim Inicio = Data_Inicial.Value.Date, Ate = Data_Final.Value.Date.AddDays(1)
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)

@@ -32,15 +32,12 @@ Public Class Classe_Encomendas_Relatorio
     ''' <summary>The orders read by the last search, by customer and date.</summary>
     Public Property Lista As New List(Of Linha_Encomenda_Relatorio)
 
-    Private Shared Function Chave(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return If(Detalhe.Valor_Salvar Is Nothing OrElse Not IsNumeric(Detalhe.Valor_Salvar), 0, CInt(Detalhe.Valor_Salvar))
-    End Function
 
     ''' <summary>Reads the orders of the filters (Lista); Pesquisa_Concluida follows (with the error, if any).</summary>
     Public Sub Pesquisar_Encomendas()
         Dim Erro As Exception = Nothing
         Try
-            Dim Filial = Chave(Detalhe_Filial), Fornecedor = Chave(Detalhe_Fornecedor), Cliente = Chave(Detalhe_Cliente), Produto = Chave(Detalhe_Prod_Serv)
+            Dim Filial = Chave_Filtro(Detalhe_Filial), Fornecedor = Chave_Filtro(Detalhe_Fornecedor), Cliente = Chave_Filtro(Detalhe_Cliente), Produto = Chave_Filtro(Detalhe_Prod_Serv)
             Dim Situacoes = [Enum].GetValues(GetType(Situacao_Encomenda)).Cast(Of Situacao_Encomenda)().
                 ToDictionary(Function(S) CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S)), Function(S) JaltaRio_Funcoes.Ex_Enumeradores.Ler_Nome(S))
             Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)

@@ -35,9 +35,6 @@ Public Class Classe_Estatistica_Orcamento_Relatorio
                                                            .Media = Math.Round(Total / Do_Vendedor.Count(), 2)}).ToList()
     End Function
 
-    Private Shared Function Chave(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return CInt(If(Detalhe.Valor_Salvar, 0))
-    End Function
 
     ''' <summary>Validates the period and reads the quotes; Pesquisa_Concluida tells the end (or the error of the reading).</summary>
     Public Sub Pesquisar()
@@ -46,7 +43,7 @@ Public Class Classe_Estatistica_Orcamento_Relatorio
         Try
             Dim Orcamento = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Saida.Orcamento))
             Dim Inicio = Data_Inicial.Value.Date, Fim = Data_Final.Value.Date.AddDays(1)
-            Dim Filial = Chave(Detalhe_Filial), Vendedor = Chave(Detalhe_Vendedor), Classe = Chave(Detalhe_Classe_Cliente)
+            Dim Filial = Chave_Filtro(Detalhe_Filial), Vendedor = Chave_Filtro(Detalhe_Vendedor), Classe = Chave_Filtro(Detalhe_Classe_Cliente)
             Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
                 Orcamentos = (From V In Contexto.Set(Of View_Movimento_Pesquisa)().AsNoTracking()
                               Join M In Contexto.Set(Of Movimento)().AsNoTracking() On V.Ordem_Movimento Equals M.Ordem

@@ -74,15 +74,12 @@ Public Class Classe_Estoque_Relatorio
         Return Imprimir_Menor_Igual_Zero OrElse Imprimir_Menor_Zero
     End Function
 
-    Private Shared Function Chave(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return CInt(If(Detalhe.Valor_Salvar, 0))
-    End Function
 
     ''' <summary>The products of the filters.</summary>
     Public Function Monta_Query(Produtos As IQueryable(Of Prod_Serv), Fornecedores As IQueryable(Of Prod_Serv_Fornecedores)) As IQueryable(Of Prod_Serv)
-        Dim Classe = Chave(Detalhe_Classe), Subclasse = Chave(Detalhe_SubClasse), Grupo = Chave(Detalhe_Grupo), Familia = Chave(Detalhe_Familia)
-        Dim Fabricante = Chave(Detalhe_Fabricante), P1 = Chave(Detalhe_Pesquisa1), P2 = Chave(Detalhe_Pesquisa2), P3 = Chave(Detalhe_Pesquisa3)
-        Dim Fornecedor = Chave(Detalhe_Fornecedor)
+        Dim Classe = Chave_Filtro(Detalhe_Classe), Subclasse = Chave_Filtro(Detalhe_SubClasse), Grupo = Chave_Filtro(Detalhe_Grupo), Familia = Chave_Filtro(Detalhe_Familia)
+        Dim Fabricante = Chave_Filtro(Detalhe_Fabricante), P1 = Chave_Filtro(Detalhe_Pesquisa1), P2 = Chave_Filtro(Detalhe_Pesquisa2), P3 = Chave_Filtro(Detalhe_Pesquisa3)
+        Dim Fornecedor = Chave_Filtro(Detalhe_Fornecedor)
         Dim Inativos = Imprimir_Inativos
         Return Produtos.Where(Function(P) (Inativos OrElse Not P.Inativo) AndAlso
                                           (Classe = 0 OrElse P.Ordem_Classe = Classe) AndAlso (Subclasse = 0 OrElse P.Ordem_Subclasse = Subclasse) AndAlso
@@ -94,10 +91,10 @@ Public Class Classe_Estoque_Relatorio
 
     ''' <summary>Reads the products of the filters with their stock in the branch (required); Pesquisa_Concluida tells the end (or the error of the reading).</summary>
     Public Sub Pesquisar_Estoque()
-        If Chave(Detalhe_Filial) = 0 Then Throw New Campo_Obrigatorio_Branco("Filial", "O campo 'Filial' deve ser preenchido.")
+        If Chave_Filtro(Detalhe_Filial) = 0 Then Throw New Campo_Obrigatorio_Branco("Filial", "O campo 'Filial' deve ser preenchido.")
         Dim Erro As Exception = Nothing
         Try
-            Dim Filial = Chave(Detalhe_Filial)
+            Dim Filial = Chave_Filtro(Detalhe_Filial)
             Dim Entrada = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada))
             Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
                 Dim Produtos = Monta_Query(Contexto.Set(Of Prod_Serv)().AsNoTracking(), Contexto.Set(Of Prod_Serv_Fornecedores)().AsNoTracking())

@@ -24,16 +24,13 @@ Public Class Classe_Estoque_Serie_Relatorio
     ''' <summary>The serial numbers in stock read by the last search, by product and number.</summary>
     Public Property Lista As New List(Of Linha_Estoque_Serie)
 
-    Private Shared Function Chave(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return If(Detalhe.Valor_Salvar Is Nothing OrElse Not IsNumeric(Detalhe.Valor_Salvar), 0, CInt(Detalhe.Valor_Salvar))
-    End Function
 
     ''' <summary>The error of the first filter typed that names no row (branch, product); Nothing when all are right.</summary>
     Public Function Efetuar_Validacoes() As Campo_Incorreto
-        If Not String.IsNullOrWhiteSpace(Convert.ToString(Detalhe_Filial.Valor_Chave)) AndAlso Chave(Detalhe_Filial) = 0 Then
+        If Not String.IsNullOrWhiteSpace(Convert.ToString(Detalhe_Filial.Valor_Chave)) AndAlso Chave_Filtro(Detalhe_Filial) = 0 Then
             Return New Campo_Incorreto("Filial", "O código informado em 'Filial' não existe.")
         End If
-        If Not String.IsNullOrWhiteSpace(Convert.ToString(Detalhe_Produto.Valor_Chave)) AndAlso Chave(Detalhe_Produto) = 0 Then
+        If Not String.IsNullOrWhiteSpace(Convert.ToString(Detalhe_Produto.Valor_Chave)) AndAlso Chave_Filtro(Detalhe_Produto) = 0 Then
             Return New Campo_Incorreto("Produto", "O código informado em 'Produto' não existe.")
         End If
         Return Nothing
@@ -47,7 +44,7 @@ Public Class Classe_Estoque_Serie_Relatorio
 
     ''' <summary>Reads the serial numbers in stock of the filters (Lista).</summary>
     Private Sub Pesquisar_Estoque_Serie()
-        Dim Filial = Chave(Detalhe_Filial), Produto = Chave(Detalhe_Produto)
+        Dim Filial = Chave_Filtro(Detalhe_Filial), Produto = Chave_Filtro(Detalhe_Produto)
         Dim Entrada = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada))
         Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Movimentos = (From S In Contexto.Set(Of View_Movimento_Prod_Serv_Serie)().AsNoTracking()

@@ -68,9 +68,6 @@ Public Class Classe_Estoque_Varias_Filiais_Relatorio
         If Filial IsNot Nothing Then Controlador_Texto_Filial.Remove(Filial)
     End Sub
 
-    Private Shared Function Chave(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return CInt(If(Detalhe.Valor_Salvar, 0))
-    End Function
 
     ''' <summary>
     ''' The stock of each product (key) in each branch (key) from the effected items given: entries add, exits take
@@ -94,8 +91,8 @@ Public Class Classe_Estoque_Varias_Filiais_Relatorio
         Try
             Dim Ordens = Controlador_Texto_Filial.Select(Function(F) F.Ordem).ToList()
             Dim Entrada = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada))
-            Dim Fornecedor = Chave(Detalhe_Fornecedor), Classe = Chave(Detalhe_Classe), Subclasse = Chave(Detalhe_SubClasse), Grupo = Chave(Detalhe_Grupo)
-            Dim Familia = Chave(Detalhe_Familia), Fabricante = Chave(Detalhe_Fabricante), P1 = Chave(Detalhe_Pesquisa1), P2 = Chave(Detalhe_Pesquisa2), P3 = Chave(Detalhe_Pesquisa3)
+            Dim Fornecedor = Chave_Filtro(Detalhe_Fornecedor), Classe = Chave_Filtro(Detalhe_Classe), Subclasse = Chave_Filtro(Detalhe_SubClasse), Grupo = Chave_Filtro(Detalhe_Grupo)
+            Dim Familia = Chave_Filtro(Detalhe_Familia), Fabricante = Chave_Filtro(Detalhe_Fabricante), P1 = Chave_Filtro(Detalhe_Pesquisa1), P2 = Chave_Filtro(Detalhe_Pesquisa2), P3 = Chave_Filtro(Detalhe_Pesquisa3)
             Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
                 Dim Fornecedores = Contexto.Set(Of Prod_Serv_Fornecedores)()
                 Dim Produtos = Contexto.Set(Of Prod_Serv)().AsNoTracking().

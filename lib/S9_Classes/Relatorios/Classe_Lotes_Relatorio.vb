@@ -52,13 +52,10 @@ Public Class Classe_Lotes_Relatorio
     ''' <summary>The lots read by the last search.</summary>
     Public Property Linhas As New List(Of Linha_Lote_Relatorio)
 
-    Private Shared Function Chave(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return CInt(If(Detalhe.Valor_Salvar, 0))
-    End Function
 
     ''' <summary>The branch and the period are required.</summary>
     Public Sub Validar()
-        If Chave(Detalhe_Filial) = 0 Then Throw New Campo_Obrigatorio_Branco("Filial", "O campo 'Filial' deve ser preenchido.")
+        If Chave_Filtro(Detalhe_Filial) = 0 Then Throw New Campo_Obrigatorio_Branco("Filial", "O campo 'Filial' deve ser preenchido.")
         Validar_Periodo()
     End Sub
 
@@ -72,9 +69,9 @@ Public Class Classe_Lotes_Relatorio
     ''' <summary>Validates the filters, reads the lots and prints them.</summary>
     Public Sub Pesquisar_Lotes()
         Validar()
-        Dim Filial = Chave(Detalhe_Filial), Produto = Chave(Detalhe_Produto)
-        Dim Classe = Chave(Detalhe_Classe), Subclasse = Chave(Detalhe_SubClasse), Grupo = Chave(Detalhe_Grupo), Familia = Chave(Detalhe_Familia)
-        Dim Fabricante = Chave(Detalhe_Fabricante), P1 = Chave(Detalhe_Pesquisa1), P2 = Chave(Detalhe_Pesquisa2), P3 = Chave(Detalhe_Pesquisa3)
+        Dim Filial = Chave_Filtro(Detalhe_Filial), Produto = Chave_Filtro(Detalhe_Produto)
+        Dim Classe = Chave_Filtro(Detalhe_Classe), Subclasse = Chave_Filtro(Detalhe_SubClasse), Grupo = Chave_Filtro(Detalhe_Grupo), Familia = Chave_Filtro(Detalhe_Familia)
+        Dim Fabricante = Chave_Filtro(Detalhe_Fabricante), P1 = Chave_Filtro(Detalhe_Pesquisa1), P2 = Chave_Filtro(Detalhe_Pesquisa2), P3 = Chave_Filtro(Detalhe_Pesquisa3)
         Dim Inicio = Data_Inicial.Value.Date, Fim = Data_Final.Value.Date
         Dim Ate = Fim.AddDays(1)
         Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)

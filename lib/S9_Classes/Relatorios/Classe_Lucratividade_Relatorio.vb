@@ -65,19 +65,16 @@ Public Class Classe_Lucratividade_Relatorio
     ''' <summary>The groups read by the last search, the most profitable first.</summary>
     Public Property Lista As New List(Of Linha_Lucratividade)
 
-    Private Shared Function Chave(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return CInt(If(Detalhe.Valor_Salvar, 0))
-    End Function
 
     ''' <summary>Branch and dates required; the supplier, manufacturer and search filters refused outside the Corporate edition.</summary>
     Private Sub Validar()
-        If Chave(Detalhe_Filial) = 0 Then Throw New Campo_Obrigatorio_Branco("Filial", "O campo 'Filial' deve ser preenchido.")
+        If Chave_Filtro(Detalhe_Filial) = 0 Then Throw New Campo_Obrigatorio_Branco("Filial", "O campo 'Filial' deve ser preenchido.")
         Validar_Periodo()
         If Ambiente.Seguranca.Habilita_Corporate Then Exit Sub
         For Each Filtro In {Tuple.Create(CType(Detalhe_Fornecedor, Detalhes_Sub_Tabela), "Fornecedor"), Tuple.Create(CType(Detalhe_Fabricante, Detalhes_Sub_Tabela), "Fabricante"),
                             Tuple.Create(CType(Detalhe_Pesquisa1, Detalhes_Sub_Tabela), "Pesquisa 1"), Tuple.Create(CType(Detalhe_Pesquisa2, Detalhes_Sub_Tabela), "Pesquisa 2"),
                             Tuple.Create(CType(Detalhe_Pesquisa3, Detalhes_Sub_Tabela), "Pesquisa 3")}
-            If Chave(Filtro.Item1) <> 0 Then Throw New Campo_Corporate(Filtro.Item2, Ambiente.Sistema.Mensagem_Padrao_Para_Corporate)
+            If Chave_Filtro(Filtro.Item1) <> 0 Then Throw New Campo_Corporate(Filtro.Item2, Ambiente.Sistema.Mensagem_Padrao_Para_Corporate)
         Next
     End Sub
 
@@ -100,9 +97,9 @@ Public Class Classe_Lucratividade_Relatorio
         Validar()
         Dim Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Saida))
         Dim Inicio = Data_Inicial.Value.Date, Fim = Data_Final.Value.Date.AddDays(1)
-        Dim Filial = Chave(Detalhe_Filial), Fornecedor = Chave(Detalhe_Fornecedor), Vendedor = Chave(Detalhe_Vendedor), Classe_Cliente = Chave(Detalhe_Classe_Cliente)
-        Dim Classe = Chave(Detalhe_Classe), Subclasse = Chave(Detalhe_SubClasse), Grupo = Chave(Detalhe_Grupo), Familia = Chave(Detalhe_Familia)
-        Dim Fabricante = Chave(Detalhe_Fabricante), P1 = Chave(Detalhe_Pesquisa1), P2 = Chave(Detalhe_Pesquisa2), P3 = Chave(Detalhe_Pesquisa3)
+        Dim Filial = Chave_Filtro(Detalhe_Filial), Fornecedor = Chave_Filtro(Detalhe_Fornecedor), Vendedor = Chave_Filtro(Detalhe_Vendedor), Classe_Cliente = Chave_Filtro(Detalhe_Classe_Cliente)
+        Dim Classe = Chave_Filtro(Detalhe_Classe), Subclasse = Chave_Filtro(Detalhe_SubClasse), Grupo = Chave_Filtro(Detalhe_Grupo), Familia = Chave_Filtro(Detalhe_Familia)
+        Dim Fabricante = Chave_Filtro(Detalhe_Fabricante), P1 = Chave_Filtro(Detalhe_Pesquisa1), P2 = Chave_Filtro(Detalhe_Pesquisa2), P3 = Chave_Filtro(Detalhe_Pesquisa3)
         Dim Medio = Tabela_Custo = Tabelas_Custo.Custo_Medio
         Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Fornecedores = Contexto.Set(Of Prod_Serv_Fornecedores)()

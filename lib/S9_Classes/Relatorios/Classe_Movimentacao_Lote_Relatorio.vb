@@ -31,9 +31,6 @@ Public Class Classe_Movimentacao_Lote_Relatorio
     ''' <summary>The movements read by the last search, the oldest first.</summary>
     Public Property Lista As New List(Of Linha_Movimentacao_Lote)
 
-    Private Shared Function Chave(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return If(Detalhe.Valor_Salvar Is Nothing OrElse Not IsNumeric(Detalhe.Valor_Salvar), 0, CInt(Detalhe.Valor_Salvar))
-    End Function
 
     ''' <summary>The movements in date order, each with the lot's balance after it (entries add, exits take away).</summary>
     Public Shared Function Com_Saldo(Movimentos As IEnumerable(Of Linha_Movimentacao_Lote)) As List(Of Linha_Movimentacao_Lote)
@@ -48,9 +45,9 @@ Public Class Classe_Movimentacao_Lote_Relatorio
 
     ''' <summary>Product and lot required; reads the lot's movements (Lista) and raises Pesquisa_Concluida.</summary>
     Public Sub Pesquisar_Vendas()
-        If Chave(Detalhe_Prod_Serv) = 0 Then Throw New Campo_Obrigatorio_Branco("Produto", "O campo 'Produto' deve ser preenchido.")
-        If Chave(Detalhe_Prod_Serv_Lote) = 0 Then Throw New Campo_Obrigatorio_Branco("Lote", "O campo 'Lote' deve ser preenchido.")
-        Dim Produto = Chave(Detalhe_Prod_Serv), Lote = Chave(Detalhe_Prod_Serv_Lote)
+        If Chave_Filtro(Detalhe_Prod_Serv) = 0 Then Throw New Campo_Obrigatorio_Branco("Produto", "O campo 'Produto' deve ser preenchido.")
+        If Chave_Filtro(Detalhe_Prod_Serv_Lote) = 0 Then Throw New Campo_Obrigatorio_Branco("Lote", "O campo 'Lote' deve ser preenchido.")
+        Dim Produto = Chave_Filtro(Detalhe_Prod_Serv), Lote = Chave_Filtro(Detalhe_Prod_Serv_Lote)
         Dim Entrada = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada))
         Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Lidos = (From L In Contexto.Set(Of View_Movimento_Prod_Serv_Lote)().AsNoTracking()

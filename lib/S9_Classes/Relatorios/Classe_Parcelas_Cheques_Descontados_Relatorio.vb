@@ -43,9 +43,6 @@ Public Class Classe_Parcelas_Cheques_Descontados_Relatorio
     ''' <summary>The lines read by the last search.</summary>
     Public Property Linhas As New List(Of Linha_Parcela_Descontada)
 
-    Private Shared Function Chave(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return CInt(If(Detalhe.Valor_Salvar, 0))
-    End Function
 
     ''' <summary>The situations the report reads.</summary>
     Public Shared Function Situacoes(Somente_Custodia As Boolean) As List(Of String)
@@ -56,12 +53,12 @@ Public Class Classe_Parcelas_Cheques_Descontados_Relatorio
     ''' <summary>Validates the period and the branch and reads the lines; Pesquisa_Concluida tells the end (or the error of the reading).</summary>
     Public Sub Pesquisar_Parcelas_Cheques()
         Validar_Periodo()
-        If Chave(Detalhe_Filial) = 0 Then Throw New Campo_Obrigatorio_Branco("Filial", "O campo 'Filial' deve ser preenchido.")
+        If Chave_Filtro(Detalhe_Filial) = 0 Then Throw New Campo_Obrigatorio_Branco("Filial", "O campo 'Filial' deve ser preenchido.")
         Dim Erro As Exception = Nothing
         Try
             Dim Lidas = Situacoes(Somente_Custodia_De_Cheques)
             Dim Pagar_Receber_Codigo = Classe_Financeiro_Contas_Filtros_v2.Codigo(If(Tipo = 1, Pagar_Receber.Receber, Pagar_Receber.Pagar))
-            Dim Filial = Chave(Detalhe_Filial), Cliente = Chave(Detalhe_Cliente), Fornecedor = Chave(Detalhe_Fornecedor)
+            Dim Filial = Chave_Filtro(Detalhe_Filial), Cliente = Chave_Filtro(Detalhe_Cliente), Fornecedor = Chave_Filtro(Detalhe_Fornecedor)
             Dim Inicio = Data_Inicial.Value.Date, Ate = Data_Final.Value.Date.AddDays(1)
             Dim Por_Vencimento = Data_De = 1, Canceladas = Mostrar_Canceladas
             Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)

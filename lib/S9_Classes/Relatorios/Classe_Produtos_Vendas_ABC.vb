@@ -67,9 +67,6 @@ Public Class Classe_Produtos_Vendas_ABC
     ''' <summary>The products read by the last search, the one sold most first.</summary>
     Public Property Linhas As New List(Of Linha_Produto_ABC)
 
-    Private Shared Function Chave(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return CInt(If(Detalhe.Valor_Salvar, 0))
-    End Function
 
     ''' <summary>
     ''' Dates and both shares required (A and B together under 100%); the filters by class of customers, sellers and
@@ -87,7 +84,7 @@ Public Class Classe_Produtos_Vendas_ABC
                                 Tuple.Create(CType(Detalhe_Vendedor, Detalhes_Sub_Tabela), "Vendedor 1"),
                                 Tuple.Create(CType(Detalhe_Vendedor2, Detalhes_Sub_Tabela), "Vendedor 2"),
                                 Tuple.Create(CType(Detalhe_Comissionado, Detalhes_Sub_Tabela), "Comissionado")}
-                If Chave(Filtro.Item1) <> 0 Then Throw New Campo_Corporate(Filtro.Item2, Ambiente.Sistema.Mensagem_Padrao_Para_Corporate)
+                If Chave_Filtro(Filtro.Item1) <> 0 Then Throw New Campo_Corporate(Filtro.Item2, Ambiente.Sistema.Mensagem_Padrao_Para_Corporate)
             Next
         End If
     End Sub
@@ -116,10 +113,10 @@ Public Class Classe_Produtos_Vendas_ABC
         Validar()
         Dim Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Saida))
         Dim Inicio = Data_Inicial.Value.Date, Fim = Data_Final.Value.Date.AddDays(1)
-        Dim Filial = Chave(Detalhe_Filial), Fornecedor = Chave(Detalhe_Cli_For), Classe_Cliente = Chave(Detalhe_Classe_Cliente)
-        Dim Vendedor1 = Chave(Detalhe_Vendedor), Vendedor2 = Chave(Detalhe_Vendedor2), Comissionado = Chave(Detalhe_Comissionado)
-        Dim Classe = Chave(Detalhe_Classe), Subclasse = Chave(Detalhe_SubClasse), Grupo = Chave(Detalhe_Grupos), Familia = Chave(Detalhe_Familia)
-        Dim Fabricante = Chave(Detalhe_Fabricante), P1 = Chave(Detalhe_Pesquisa_1), P2 = Chave(Detalhe_Pesquisa_2), P3 = Chave(Detalhe_Pesquisa_3)
+        Dim Filial = Chave_Filtro(Detalhe_Filial), Fornecedor = Chave_Filtro(Detalhe_Cli_For), Classe_Cliente = Chave_Filtro(Detalhe_Classe_Cliente)
+        Dim Vendedor1 = Chave_Filtro(Detalhe_Vendedor), Vendedor2 = Chave_Filtro(Detalhe_Vendedor2), Comissionado = Chave_Filtro(Detalhe_Comissionado)
+        Dim Classe = Chave_Filtro(Detalhe_Classe), Subclasse = Chave_Filtro(Detalhe_SubClasse), Grupo = Chave_Filtro(Detalhe_Grupos), Familia = Chave_Filtro(Detalhe_Familia)
+        Dim Fabricante = Chave_Filtro(Detalhe_Fabricante), P1 = Chave_Filtro(Detalhe_Pesquisa_1), P2 = Chave_Filtro(Detalhe_Pesquisa_2), P3 = Chave_Filtro(Detalhe_Pesquisa_3)
         Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Fornecedores = Contexto.Set(Of Prod_Serv_Fornecedores)()
             Dim Vendidos = (From I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking()

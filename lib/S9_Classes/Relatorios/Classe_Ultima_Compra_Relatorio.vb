@@ -43,9 +43,6 @@ Public Class Classe_Ultima_Compra_Relatorio
     ''' <summary>The lines read by the last search.</summary>
     Public Property Linhas As New List(Of Linha_Ultima_Compra)
 
-    Private Shared Function Chave(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return CInt(If(Detalhe.Valor_Salvar, 0))
-    End Function
 
     ''' <summary>The newest purchase of each product among the purchase lines given, in the order of the kind.</summary>
     Public Shared Function Ultimas(Compras As IEnumerable(Of Linha_Ultima_Compra), Tipo As Tipo_Ultima_Compra_Relatorio) As List(Of Linha_Ultima_Compra)
@@ -60,10 +57,10 @@ Public Class Classe_Ultima_Compra_Relatorio
 
     ''' <summary>Checks the branch and reads the last purchases, away from the screen's thread.</summary>
     Public Function Pesquisar_Ultimas_Compras() As Task
-        If Chave(Detalhe_Filial) = 0 Then Throw New Campo_Obrigatorio_Branco("Filial", "O campo 'Filial' deve ser preenchido.")
-        Dim Filial = Chave(Detalhe_Filial), Fornecedor = Chave(Detalhe_Fornecedor)
-        Dim Classe = Chave(Detalhe_Classe), Subclasse = Chave(Detalhe_SubClasse), Grupo = Chave(Detalhe_Grupo), Familia = Chave(Detalhe_Familia)
-        Dim Fabricante = Chave(Detalhe_Fabricante), P1 = Chave(Detalhe_Pesquisa1), P2 = Chave(Detalhe_Pesquisa2), P3 = Chave(Detalhe_Pesquisa3)
+        If Chave_Filtro(Detalhe_Filial) = 0 Then Throw New Campo_Obrigatorio_Branco("Filial", "O campo 'Filial' deve ser preenchido.")
+        Dim Filial = Chave_Filtro(Detalhe_Filial), Fornecedor = Chave_Filtro(Detalhe_Fornecedor)
+        Dim Classe = Chave_Filtro(Detalhe_Classe), Subclasse = Chave_Filtro(Detalhe_SubClasse), Grupo = Chave_Filtro(Detalhe_Grupo), Familia = Chave_Filtro(Detalhe_Familia)
+        Dim Fabricante = Chave_Filtro(Detalhe_Fabricante), P1 = Chave_Filtro(Detalhe_Pesquisa1), P2 = Chave_Filtro(Detalhe_Pesquisa2), P3 = Chave_Filtro(Detalhe_Pesquisa3)
         Dim Com_Inativos = Inativos, Tipo_Lista = Tipo
         Return Task.Run(Sub()
                             Dim Entrada = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada))

@@ -28,9 +28,6 @@ Public Class Classe_Vales_De_Funcionarios_Relatorio
     ''' <summary>The lines read by the last search.</summary>
     Public Property Linhas As New List(Of Linha_Vale_Funcionario)
 
-    Private Shared Function Chave(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return CInt(If(Detalhe.Valor_Salvar, 0))
-    End Function
 
     ''' <summary>The date of a voucher that the period filters on.</summary>
     Public Shared Function Data_Filtrada(Vale As View_Funcionarios_Vales, Filtrado As Integer) As Date?
@@ -53,7 +50,7 @@ Public Class Classe_Vales_De_Funcionarios_Relatorio
         Validar_Periodo()
         Dim Erro As Exception = Nothing
         Try
-            Dim Funcionario = Chave(Detalhe_Funcionario), Filial = Chave(Detalhe_Filial)
+            Dim Funcionario = Chave_Filtro(Detalhe_Funcionario), Filial = Chave_Filtro(Detalhe_Filial)
             Dim Inicio = Data_Inicial.Value.Date.AddDays(-1), Ate = Data_Final.Value.Date.AddDays(1)
             Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
                 Dim Contas = Contexto.Set(Of Financeiro_Contas)()

@@ -44,9 +44,6 @@ Public Class Classe_Vendas_De_Produtos_Por_Cliente_Relatorio
     ''' <summary>The products bought by each customer, read by the last search.</summary>
     Public Property Lista As New List(Of Linha_Produto_Cliente)
 
-    Private Shared Function Chave(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return If(Detalhe.Valor_Salvar Is Nothing OrElse Not IsNumeric(Detalhe.Valor_Salvar), 0, CInt(Detalhe.Valor_Salvar))
-    End Function
 
     ''' <summary>Reads the products sold to each customer of the filters (Lista); Pesquisa_Concluida follows (with the error, if any).</summary>
     Public Sub Pesquisar_Vendas()
@@ -55,9 +52,9 @@ Public Class Classe_Vendas_De_Produtos_Por_Cliente_Relatorio
         Try
             Dim Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Saida))
             Dim Inicio = Data_Inicial.Value.Date, Fim = Data_Final.Value.Date.AddDays(1)
-            Dim Filial = Chave(Detalhe_Filial), Fornecedor = Chave(Detalhe_Fornecedor), Produto = Chave(Detalhe_Produto)
-            Dim Classe = Chave(Detalhe_Classe), Subclasse = Chave(Detalhe_SubClasse), Grupo = Chave(Detalhe_Grupo), Familia = Chave(Detalhe_Familia)
-            Dim Fabricante = Chave(Detalhe_Fabricante), P1 = Chave(Detalhe_Pesquisa1), P2 = Chave(Detalhe_Pesquisa2), P3 = Chave(Detalhe_Pesquisa3)
+            Dim Filial = Chave_Filtro(Detalhe_Filial), Fornecedor = Chave_Filtro(Detalhe_Fornecedor), Produto = Chave_Filtro(Detalhe_Produto)
+            Dim Classe = Chave_Filtro(Detalhe_Classe), Subclasse = Chave_Filtro(Detalhe_SubClasse), Grupo = Chave_Filtro(Detalhe_Grupo), Familia = Chave_Filtro(Detalhe_Familia)
+            Dim Fabricante = Chave_Filtro(Detalhe_Fabricante), P1 = Chave_Filtro(Detalhe_Pesquisa1), P2 = Chave_Filtro(Detalhe_Pesquisa2), P3 = Chave_Filtro(Detalhe_Pesquisa3)
             Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
                 Dim Fornecedores = Contexto.Set(Of Prod_Serv_Fornecedores)()
                 Lista = (From I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking()

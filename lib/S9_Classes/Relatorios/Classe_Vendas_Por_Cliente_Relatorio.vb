@@ -57,17 +57,14 @@ Public Class Classe_Vendas_Por_Cliente_Relatorio
         Next
     End Sub
 
-    Private Shared Function Chave(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return CInt(If(Detalhe.Valor_Salvar, 0))
-    End Function
 
     ''' <summary>The sales of the filters and their customers (by key).</summary>
     Protected Sub Ler_Vendas(ByRef Clientes As Dictionary(Of Integer, Cli_For))
         Dim Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Saida))
         Dim Inicio = Data_Inicial.Value.Date
         Dim Fim = Data_Final.Value.Date.AddDays(1)
-        Dim Filial = Chave(Detalhe_Filial), Cliente = Chave(Detalhe_Cliente), Classe = Chave(Detalhe_Classe_Cliente)
-        Dim Vendedor = Chave(Detalhe_Vendedor), Vendedor2 = Chave(Detalhe_Vendedor2), Comissionado = Chave(Detalhe_Comissionado)
+        Dim Filial = Chave_Filtro(Detalhe_Filial), Cliente = Chave_Filtro(Detalhe_Cliente), Classe = Chave_Filtro(Detalhe_Classe_Cliente)
+        Dim Vendedor = Chave_Filtro(Detalhe_Vendedor), Vendedor2 = Chave_Filtro(Detalhe_Vendedor2), Comissionado = Chave_Filtro(Detalhe_Comissionado)
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Itens = Contexto.Set(Of View_Movimento_Prod_Serv)()
             Dim Consulta = From M In Contexto.Set(Of Movimento)().AsNoTracking()

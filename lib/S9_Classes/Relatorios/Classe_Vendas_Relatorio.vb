@@ -52,9 +52,6 @@ Public Class Classe_Vendas_Relatorio
     ''' <summary>The items (or serial numbers) read by the last search.</summary>
     Public Property Lista As New List(Of Linha_Venda_Relatorio)
 
-    Private Shared Function Chave(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return CInt(If(Detalhe.Valor_Salvar, 0))
-    End Function
 
     ''' <summary>Dates required, the final one not before the first; a branch typed that names no branch is refused.</summary>
     Private Sub Validar()
@@ -71,10 +68,10 @@ Public Class Classe_Vendas_Relatorio
         Try
             Dim Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Saida))
             Dim Inicio = Data_Inicial.Value.Date, Fim = Data_Final.Value.Date.AddDays(1)
-            Dim Filial = Chave(Detalhe_Filial), Cliente = Chave(Detalhe_Cliente), Fornecedor = Chave(Detalhe_Fornecedor)
-            Dim Vendedor1 = Chave(Detalhe_Vendedor1), Vendedor2 = Chave(Detalhe_Vendedor2), Comissionado = Chave(Detalhe_Comissionado)
-            Dim Classe = Chave(Detalhe_Classe), Subclasse = Chave(Detalhe_SubClasse), Grupo = Chave(Detalhe_Grupos), Familia = Chave(Detalhe_Familia)
-            Dim Fabricante = Chave(Detalhe_Fabricante), P1 = Chave(Detalhe_Pesquisa1), P2 = Chave(Detalhe_Pesquisa2), P3 = Chave(Detalhe_Pesquisa3)
+            Dim Filial = Chave_Filtro(Detalhe_Filial), Cliente = Chave_Filtro(Detalhe_Cliente), Fornecedor = Chave_Filtro(Detalhe_Fornecedor)
+            Dim Vendedor1 = Chave_Filtro(Detalhe_Vendedor1), Vendedor2 = Chave_Filtro(Detalhe_Vendedor2), Comissionado = Chave_Filtro(Detalhe_Comissionado)
+            Dim Classe = Chave_Filtro(Detalhe_Classe), Subclasse = Chave_Filtro(Detalhe_SubClasse), Grupo = Chave_Filtro(Detalhe_Grupos), Familia = Chave_Filtro(Detalhe_Familia)
+            Dim Fabricante = Chave_Filtro(Detalhe_Fabricante), P1 = Chave_Filtro(Detalhe_Pesquisa1), P2 = Chave_Filtro(Detalhe_Pesquisa2), P3 = Chave_Filtro(Detalhe_Pesquisa3)
             Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
                 Dim Fornecedores = Contexto.Set(Of Prod_Serv_Fornecedores)()
                 Dim Consulta = From I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking()
