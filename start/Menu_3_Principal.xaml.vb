@@ -90,6 +90,9 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Cadastros, "Passos de Cobrança", "Config_Passos_Cobranca", Function() New Tela_Passos_De_Cobranca)
         Entrada(SubMenu_Cad_ProdServ, "Alterar Dados", "Alterar_Dados", Function() New Tela_ProdServ_Alteracoes)
         Entrada(SubMenu_Cad_ProdServ, "Lançar Promoções", "Lancar_Promocoes", Function() New Tela_ProdServ_Lancar_Promocao)
+        Entrada(SubMenu_Cad_ProdServ, "Lançamento de Preços", "Lancamento_Precos", Function() New Tela_Lanca_Preco)
+        Entrada(SubMenu_Cad_ProdServ, "Produtos e Serviços - Busca Rápida", "Prod_Serv", Function() New Tela_ProdServ_Busca)
+        Entrada(SubMenu_Cad_ProdServ, "Manutenção de Séries", "Prod_Serv", Function() New Tela_Manutencao_Series)
 
         Dim Item_Informacoes As New JaltaRioMenu_Principal_Item With {.Header = "Informações"}
         AddHandler Item_Informacoes.Click, Sub() Menu_Principal.Exibindo_Informacoes = True
