@@ -35,6 +35,7 @@ Public Class Classe_Movimento_NFe
     Private _Controlador_Filtro As Filtro_NFe
     Private _Controlador_Permissoes As Permissoes_NFe
     Private _RetconsSitNFe As Retorno_Consulta_Situacao
+    Private _Controlador_Configuracao As Classe_Configuracoes
 
     Public Sub New()
         Me.New(Tipo_Movimento.Saida)
@@ -137,6 +138,20 @@ Public Class Classe_Movimento_NFe
         Get
             If _Controlador_Filtro Is Nothing Then _Controlador_Filtro = New Filtro_NFe(Conexao)
             Return _Controlador_Filtro
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The settings of the batch sending screen, kept per branch and direction (NFE_ENVIAR_VARIAS_S or _E);
+    ''' its settings panel writes them (Salvar_Configuracoes) or drops its changes (Cancela_Alteracoes).
+    ''' </summary>
+    Public ReadOnly Property Controlador_Configuracao As Classe_Configuracoes
+        Get
+            If _Controlador_Configuracao Is Nothing Then
+                _Controlador_Configuracao = New Classe_Configuracoes(Conexao, Caminho_ArqID, If(Ambiente.Filial_Atual.Instancia Is Nothing, 0, CInt(Ambiente.Filial_Atual.Instancia.Ordem)),
+                                                                     "NFE_ENVIAR_VARIAS_" & If(_Tipo_Movimento = Tipo_Movimento.Entrada, "E", "S"), "", False, True)
+            End If
+            Return _Controlador_Configuracao
         End Get
     End Property
 
