@@ -11,7 +11,7 @@ Imports S9_Funcoes
 ''' Screen that gathers card receivables into one batch. The base list shows the search results,
 ''' their totals and the gross value, and offers the grid links to each account's origin.
 ''' </summary>
-Public Class Tela_Financeiro_Minha_Lista_Junta_Lote
+Partial Public Class Tela_Financeiro_Minha_Lista_Junta_Lote
 #Region "Controles"
     Inherits Tela_Minha_Lista(Of Financeiro_Contas, IFinanceiro_Contas, Classe_Financeiro_Contas_Manutencao_Cartao_Lote_v2)
 

@@ -468,4 +468,36 @@ Public Class JaltaRioTela_Acoplavel
 
 #End Region
 
+#Region "Connection"
+
+    ''' <summary>
+    ''' Before a screen reads or writes data: when the program reaches the database over the internet and the branch
+    ''' asks for the check (its Verificar_Conexao_Internet), opens the main connection; while it cannot be opened the
+    ''' user is told and may try again. Declining stops the action with the error of the connection.
+    ''' </summary>
+    Public Async Function Verificar_Conexao_Async() As Task
+        If Not S9_Ambiente.Ambiente.Sistema.Instancia.Rodando_Via_Internet Then Return
+        Dim Filial As Object = S9_Ambiente.Ambiente.Filial_Atual.Instancia
+        If Filial Is Nothing OrElse Not CBool(Filial.Verificar_Conexao_Internet) Then Return
+        Do
+            Dim Erro As Exception = Nothing
+            Try
+                Using Conexao As New System.Data.SqlClient.SqlConnection(S9_Ambiente.Ambiente.Banco_Dados.Conexao_Shop9)
+                    Await Conexao.OpenAsync()
+                End Using
+                Return
+            Catch ex As Exception When TypeOf ex Is System.Data.Common.DbException OrElse TypeOf ex Is InvalidOperationException
+                Erro = ex
+            End Try
+            Dim Texto = "Não foi possível conectar ao banco de dados (" & Erro.Message & ")." & vbCrLf & "Tentar novamente?"
+            Dim Janela = Janela_Responsavel
+            Dim Resposta = If(Janela Is Nothing,
+                              MessageBox.Show(Texto, "Atenção", MessageBoxButton.YesNo, MessageBoxImage.Warning),
+                              MessageBox.Show(Janela, Texto, "Atenção", MessageBoxButton.YesNo, MessageBoxImage.Warning))
+            If Resposta <> MessageBoxResult.Yes Then Throw Erro
+        Loop
+    End Function
+
+#End Region
+
 End Class
