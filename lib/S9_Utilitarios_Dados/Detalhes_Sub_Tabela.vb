@@ -113,6 +113,23 @@ Public MustInherit Class Detalhes_Sub_Tabela
         End Set
     End Property
 
+    ''' <summary>
+    ''' The code and the text of the row chosen as one read-only field shows them ("code - text"; "" when none). Setting
+    ''' it sets Valor_Chave to the code (the text before " - ").
+    ''' </summary>
+    Public Property Detalhe As String
+        Get
+            If Vazio(_Valor_Chave) Then Return ""
+            Dim Texto = Convert.ToString(_Valor_Detalhe)
+            Return Convert.ToString(_Valor_Chave) & If(String.IsNullOrEmpty(Texto), "", " - " & Texto)
+        End Get
+        Set(value As String)
+            If value = Detalhe Then Exit Property
+            Dim Fim = If(value, "").IndexOf(" - ")
+            Valor_Chave = If(Fim < 0, If(value, ""), value.Substring(0, Fim))
+        End Set
+    End Property
+
     Public Property Valor_Adicional As Object
         Get
             Return _Valor_Adicional
@@ -175,6 +192,7 @@ Public MustInherit Class Detalhes_Sub_Tabela
 
     Protected Sub Avisar(Propriedade As String)
         RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(Propriedade))
+        If Propriedade = "Valor_Chave" OrElse Propriedade = "Valor_Detalhe" Then RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("Detalhe"))
     End Sub
 
 #End Region

@@ -26,4 +26,14 @@ Public Class Tamanhos
         End Set
     End Property
 
+    Private _Nome As String
+    Public Property Nome As String
+        Get
+            Return _Nome
+        End Get
+        Set(value As String)
+            SetProperty(_Nome, value)
+        End Set
+    End Property
+
 End Class
