@@ -506,7 +506,7 @@ Public Class MessagesPanel
 
                                       ' Seleciona a primeira mensagem
                                       If Controlador_Mensagem.Lista_Tem_Registros Then
-                                          CType(_Tela_Lista.ListBox_Lista_Mensagens, ListBox).SelectedIndex = 0
+                                          CType(_Tela_Lista.ListBox_Lista_Mensagens, DataGrid).SelectedIndex = 0
                                       Else
                                           _Tela_Edicao.Mensagem = Nothing
                                           _Tela_Edicao.Editando_Mensagem = False

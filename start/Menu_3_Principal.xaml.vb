@@ -89,6 +89,7 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Cadastros, "Parâmetros da Filial - Busca", "Parametros_Filial", Function() New Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Filiais, S9_Classe_Dados.Filiais, S9_Classes.Classe_Filial, Tela_Parametros_Filial)("Parâmetros da Filial - Busca", {"Busca_Simples"}, "", "Estilo_Borda_Externa_Cadastro", "Nome", Nothing, Nothing, Nothing, False, False, Nothing, "", "Últimos Acessados", Nothing, True, Nothing, False, Ambiente.Versao_Shop.Normal))
         Entrada(Menu_Principal.Cadastros, "Assistente para Nova Filial", "Parametros_Filial", Function() New Tela_Assistente_Nova_Filial)
         Entrada(Menu_Principal.Cadastros, "Passos de Cobrança", "Config_Passos_Cobranca", Function() New Tela_Passos_De_Cobranca)
+        Entrada(Menu_Principal.Escritorio, "Mensagens - Painel", "Mensagens", Function() New MessagesPanel)
         Entrada(SubMenu_Cad_ProdServ, "Alterar Dados", "Alterar_Dados", Function() New Tela_ProdServ_Alteracoes)
         Entrada(SubMenu_Cad_ProdServ, "Lançar Promoções", "Lancar_Promocoes", Function() New Tela_ProdServ_Lancar_Promocao)
         Entrada(SubMenu_Cad_ProdServ, "Lançamento de Preços", "Lancamento_Precos", Function() New Tela_Lanca_Preco)

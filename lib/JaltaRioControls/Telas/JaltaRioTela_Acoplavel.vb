@@ -254,12 +254,12 @@ Public Class JaltaRioTela_Acoplavel
 
 #Region "Docking"
 
-    ''' <summary>True while the screen is in the work area of the main menu.</summary>
+    ''' <summary>True while the screen is in the work area of the main menu (or placed inside another screen, which sets it).</summary>
     Public Property Acoplado As Boolean
         Get
             Return _Acoplado
         End Get
-        Friend Set(value As Boolean)
+        Set(value As Boolean)
             _Acoplado = value
         End Set
     End Property

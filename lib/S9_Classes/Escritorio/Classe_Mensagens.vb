@@ -72,13 +72,13 @@ Public Class Classe_Mensagens
     ''' <summary>Whether a folder is being named or renamed on the folders manager.</summary>
     Public Property Editando_Pasta As Boolean
 
-    Private _Controlador_Funcionarios As S9Classe_Dados(Of Funcionarios)
+    Private _Controlador_Funcionarios As Classe_Mensagens_Funcionarios
 
     ''' <summary>The employees a message can be sent to (the active ones, by nickname), read when first asked.</summary>
-    Public ReadOnly Property Controlador_Funcionarios As S9Classe_Dados(Of Funcionarios)
+    Public ReadOnly Property Controlador_Funcionarios As Classe_Mensagens_Funcionarios
         Get
             If _Controlador_Funcionarios Is Nothing Then
-                _Controlador_Funcionarios = New S9Classe_Dados(Of Funcionarios)(Conexao, Caminho_ArqID)
+                _Controlador_Funcionarios = New Classe_Mensagens_Funcionarios(Conexao, Caminho_ArqID)
                 _Controlador_Funcionarios.Executa_Pesquisa(_Controlador_Funcionarios.Contexto_Lista.Set(Of Funcionarios)().
                     Where(Function(F) Not F.Inativo).OrderBy(Function(F) F.Apelido), 1, Sem_Rastreamento:=True)
             End If
@@ -191,6 +191,26 @@ Public Class Classe_Mensagens
         Dim Funcionario = Ordem_Usuario_Atual()
         Return Contexto_Linha.Set(Of View_Mensagens_Funcionarios)().Count(Function(C) C.Ordem_Funcionario = Funcionario AndAlso C.Pasta = Pasta AndAlso Not C.Lida)
     End Function
+
+    Private _Lista_Pastas As ObservableCollection(Of Funcionarios_Pastas_Mensagens)
+
+    ''' <summary>
+    ''' The user's folders with how many of his messages in each are not read yet (Total): the basic folders, then his
+    ''' own folders by name. Read when first asked; a message read updates its folder's Total.
+    ''' </summary>
+    Public ReadOnly Property Lista_Pastas As ObservableCollection(Of Funcionarios_Pastas_Mensagens)
+        Get
+            If _Lista_Pastas Is Nothing Then
+                Dim Funcionario = Ordem_Usuario_Atual()
+                Dim Nomes = [Enum].GetValues(GetType(Pastas_Basicas_Mensagem)).Cast(Of Pastas_Basicas_Mensagem)().Select(Function(P) Nome_Pasta(P)).Distinct().ToList()
+                Nomes.AddRange(Contexto_Linha.Set(Of Funcionarios_Pastas_Mensagens)().AsNoTracking().Where(Function(P) P.Ordem_Funcionario = Funcionario).
+                               OrderBy(Function(P) P.Nome).Select(Function(P) P.Nome).ToList().Where(Function(N) Not Nomes.Contains(N)))
+                _Lista_Pastas = New ObservableCollection(Of Funcionarios_Pastas_Mensagens)(
+                    Nomes.Select(Function(N) New Funcionarios_Pastas_Mensagens With {.Ordem_Funcionario = Funcionario, .Nome = N, .Total = Buscar_Contagem_Nao_Lidas(N)}))
+            End If
+            Return _Lista_Pastas
+        End Get
+    End Property
 
     ''' <summary>How many of the user's copies are in the folder.</summary>
     Public Function Buscar_Contagem(Pasta As String) As Integer
