@@ -168,6 +168,8 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Vendas por Área", "Relatorio_Vendas_Por_Area", Function() New Tela_Rel_Vendas_por_Area)
         Entrada(SubMenu_Relatorios, "Caixa", "Relatorio_Caixa", Function() New Tela_Rel_Caixa)
         Entrada(SubMenu_Relatorios, "Vendas com Desconto", "Relatorio_Vendas_Desconto", Function() New Tela_Rel_Vendas_Com_Desconto)
+        Entrada(SubMenu_Relatorios, "Vendas para Entrega Futura", "Relatorio_Vendas_Entrega_Futura", Function() New Tela_Rel_Venda_Entrega_Futura)
+        Entrada(SubMenu_Relatorios, "Comparativo de Vendas x Compras", "Relatorio_Comparativo_Vendas_Compras", Function() New AsyncScreenHost)
         Entrada(SubMenu_Relatorios, "Saldos dos Caixas", "Relatorio_Saldos_Caixas", Function() New Tela_Rel_Saldo_Caixas)
         Entrada(SubMenu_Relatorios, "Aniversariantes", "Relatorio_Cli_For_Aniversario", Function() New Tela_Rel_Cli_For_Aniversario)
         Entrada(SubMenu_Relatorios, "Análise de Validade de Crédito", "Relatorio_Analise_Validade_Credito", Function() New Tela_Rel_Cli_For_Analise_Validade_Credito)
