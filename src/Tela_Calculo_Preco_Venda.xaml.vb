@@ -106,7 +106,7 @@ Partial Public Class Tela_Calculo_Preco_Venda_Simplificado
     Private Sub _Controlador_Terminou_Calculo(Qtde As Long) Handles _Controlador.Terminou_Calculo
 
         Me.Dispatcher.BeginInvoke(Sub()
-                                      Call MessageBox.Show("Foram alterados o preço de " & Qtde & " produto(s)", Janela_Principal.Title, MessageBoxButton.OK, MessageBoxImage.Information)
+                                      Call MessageBox.Show("Foram alterados o preço de " & Qtde & " produto(s)", Janela_Responsavel.Title, MessageBoxButton.OK, MessageBoxImage.Information)
                                   End Sub)
 
         ' This log entry depends on the branch's Gravar_Log setting. The Log.Escrever entry
@@ -369,7 +369,7 @@ Partial Public Class Tela_Calculo_Preco_Venda_Simplificado
 
         ' Filters are cleared first. The item type is then fixed to Produto, and its selector
         ' is disabled so the user cannot widen it.
-        CType(_Pesquisa_Prod_Serv.Controlador, Classe_ProdServ).Controlador_Filtro.Limpar_Propriedades()
+        _Pesquisa_Prod_Serv.Controlador.Controlador_Filtro.Limpar_Propriedades()
         _Pesquisa_Prod_Serv.Controlador.Controlador_Filtro_Busca_Avancada.Tipo_Prod_Serv = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Classe_ProdServ_Filtros_Avancados.Tipo_Item.Produto)
         CType(_Pesquisa_Prod_Serv.UserControl_Filtro, UC_ProdServ_Busca_Avancada_Filtro_Consulta_2).Tipo_Item.IsEnabled = False
 
