@@ -118,6 +118,7 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Movimento, "Vendas Pendentes para Entrega Futura", "Saidas", Function() New Tela_Movimento_Prod_Serv_VEF_Visualizacao)
         Entrada(Menu_Principal.Movimento, "NF-e: Enviar Várias (Saídas)", "NFe_Enviar_Varias", Function() New Tela_NFe_Enviar_Varias(S9_Ambiente.Enumerador.Movimento.Tipo_Movimento.Saida))
         Entrada(Menu_Principal.Movimento, "NF-e: Enviar Várias (Entradas)", "NFe_Enviar_Varias", Function() New Tela_NFe_Enviar_Varias(S9_Ambiente.Enumerador.Movimento.Tipo_Movimento.Entrada))
+        Entrada(Menu_Principal.Movimento, "Receber Transferência entre Filiais", "Transferencia_Filiais", Function() New ReceberTransferenciaFiliaisTela)
         Entrada(Menu_Principal.Movimento, "Saídas em Aberto", "Saidas", Function() New UC_Movimentos_Pendentes_Sair)
         Entrada(Menu_Principal.Movimento, "Saída Especial", "Saidas", Function() New TelaSaidaEspecial)
         Entrada(Menu_Principal.Movimento, "Recibo de Várias Contas", "Recibo_Varias_Contas", Function() New Tela_Financeiro_Recibo_Varias_Contas)

@@ -253,17 +253,18 @@ Public Module Modulo_Animacoes
     ''' <summary>
     ''' Animates the height from Altura_Inicial (Nothing: the current height) to Altura_Final (Nothing: the height
     ''' the content asks for) in Tempo ms after Atraso ms, then runs Callback. Liberar_Altura_Largura: at the end
-    ''' the height is freed (automatic) instead of staying at Altura_Final.
+    ''' the height is freed (automatic) instead of staying at Altura_Final; _redimensionar says the same (the element
+    ''' is sized again by its callback or its content).
     ''' </summary>
     Public Sub Animar_Altura(Elemento As FrameworkElement, Optional Altura_Inicial As Double? = Nothing,
                              Optional Altura_Final As Double? = Nothing, Optional Aceleracao As Double? = Nothing,
                              Optional Tempo As Double = 300, Optional Atraso As Double = 0,
                              Optional Callback As Opacidade_CallBack = Nothing, Optional Liberar_Altura_Largura As Boolean = False,
                              Optional Terminou As Opacidade_CallBack = Nothing, Optional Duracao As Object = Nothing,
-                             Optional Tamanho_Final_CallBack As Opacidade_CallBack = Nothing)
+                             Optional Tamanho_Final_CallBack As Opacidade_CallBack = Nothing, Optional _redimensionar As Boolean = False)
         If Elemento Is Nothing Then Exit Sub
         Animar_Medida(Elemento, FrameworkElement.HeightProperty, Altura_Inicial, Altura_Final, Aceleracao,
-                      CInt(Inteiro(CInt(Tempo), Duracao)), CInt(Atraso), Primeira(Callback, Terminou, Tamanho_Final_CallBack), Liberar_Altura_Largura)
+                      CInt(Inteiro(CInt(Tempo), Duracao)), CInt(Atraso), Primeira(Callback, Terminou, Tamanho_Final_CallBack), Liberar_Altura_Largura OrElse _redimensionar)
     End Sub
 
     ''' <summary>Animar_Altura for the width.</summary>
@@ -272,10 +273,10 @@ Public Module Modulo_Animacoes
                               Optional Tempo As Double = 300, Optional Atraso As Double = 0,
                               Optional Callback As Opacidade_CallBack = Nothing, Optional Liberar_Altura_Largura As Boolean = False,
                               Optional Terminou As Opacidade_CallBack = Nothing, Optional Duracao As Object = Nothing,
-                             Optional Tamanho_Final_CallBack As Opacidade_CallBack = Nothing)
+                             Optional Tamanho_Final_CallBack As Opacidade_CallBack = Nothing, Optional _redimensionar As Boolean = False)
         If Elemento Is Nothing Then Exit Sub
         Animar_Medida(Elemento, FrameworkElement.WidthProperty, Largura_Inicial, Largura_Final, Aceleracao,
-                      CInt(Inteiro(CInt(Tempo), Duracao)), CInt(Atraso), Primeira(Callback, Terminou, Tamanho_Final_CallBack), Liberar_Altura_Largura)
+                      CInt(Inteiro(CInt(Tempo), Duracao)), CInt(Atraso), Primeira(Callback, Terminou, Tamanho_Final_CallBack), Liberar_Altura_Largura OrElse _redimensionar)
     End Sub
 
     ' The panels of a screen also animate as extensions (Grid_Lista.Animar_Altura(...)). They are declared for the panel

@@ -9,6 +9,9 @@ Imports S9_Utilitarios_Dados
 ''' its items in this branch as an entry of the entry operation (Detalhe_Operacao_Entrada) from the
 ''' supplier chosen (Controlador_Transferencia.Ordem_Cli_For), marking the transfer received. As a
 ''' search controller it lists the effected transfers to this branch not yet received.
+''' A transfer may also come as the file the sending branch wrote (Arquivo_Transferencia, .ts9;
+''' Tipo_Transferencia_Arquivo): Validar_Itens_Arquivo_Transferencia reads its items, and the
+''' receiving enters them the same way.
 ''' </summary>
 Public Class Classe_Transferencia_Entre_Filiais_Receber_Transferencia
     Inherits S9Classe_Dados(Of Movimento_Transferencias)
@@ -16,6 +19,34 @@ Public Class Classe_Transferencia_Entre_Filiais_Receber_Transferencia
 
     Private _Texto_Pesquisa As String = ""
     Private _Controlador_Transferencia As Classe_Saida_Tela_Transferencia
+    Private _Caminho_Arquivo As String = ""
+    Private _Tipo_Transferencia As Integer
+    Private _Arquivo_Validado As String = ""
+
+    ''' <summary>Tipo_Transferencia of a transfer file (0: a transfer of this database).</summary>
+    Public Const Tipo_Transferencia_Arquivo As Integer = 1
+
+    ''' <summary>Where the transfer received comes from (the screen's choice, by its index): 0 a transfer of this database, 1 a transfer file.</summary>
+    Public Property Tipo_Transferencia As Integer
+        Get
+            Return _Tipo_Transferencia
+        End Get
+        Set(value As Integer)
+            _Tipo_Transferencia = If(value = Tipo_Transferencia_Arquivo, Tipo_Transferencia_Arquivo, 0)
+            Envia_Propriedade_Alterada("Tipo_Transferencia")
+        End Set
+    End Property
+
+    ''' <summary>The transfer file (.ts9) chosen.</summary>
+    Public Property Caminho_Arquivo As String
+        Get
+            Return _Caminho_Arquivo
+        End Get
+        Set(value As String)
+            _Caminho_Arquivo = If(value, "")
+            Envia_Propriedade_Alterada("Caminho_Arquivo")
+        End Set
+    End Property
 
     Public Sub New()
         MyBase.New(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
@@ -25,7 +56,11 @@ Public Class Classe_Transferencia_Entre_Filiais_Receber_Transferencia
     ''' <summary>The transfer being received (movement, items and transfer data).</summary>
     Public ReadOnly Property Controlador_Transferencia As Classe_Saida_Tela_Transferencia
         Get
-            If _Controlador_Transferencia Is Nothing Then _Controlador_Transferencia = New Classe_Saida_Tela_Transferencia(False)
+            If _Controlador_Transferencia Is Nothing Then
+                _Controlador_Transferencia = New Classe_Saida_Tela_Transferencia(False)
+                ' A blank movement from the start, so the supplier chosen before any transfer is read has a row to go to.
+                _Controlador_Transferencia.Nova_Linha()
+            End If
             Return _Controlador_Transferencia
         End Get
     End Property
@@ -62,6 +97,8 @@ Public Class Classe_Transferencia_Entre_Filiais_Receber_Transferencia
     ''' <summary>Back to no transfer chosen, the settings' operation and no supplier.</summary>
     Public Sub Limpar_Campos()
         Detalhes_Transferencia.Inicializar()
+        Caminho_Arquivo = ""
+        _Arquivo_Validado = ""
         Controlador_Transferencia.Nova_Linha()
         Controlador_Transferencia.Codigo_Cli_For = ""
         Controlador_Transferencia.Nome_Cli_For = ""
@@ -99,7 +136,12 @@ Public Class Classe_Transferencia_Entre_Filiais_Receber_Transferencia
     ''' supplier chosen, and marks the transfer received by that entry. An item refused stops it.
     ''' </summary>
     Public Sub Receber_Transferencia(Tela As System.Windows.Threading.Dispatcher)
-        Carregar_Transferencia_Confirmacao()
+        Dim De_Arquivo = Tipo_Transferencia = Tipo_Transferencia_Arquivo
+        If De_Arquivo Then
+            If _Arquivo_Validado = "" OrElse _Arquivo_Validado <> Caminho_Arquivo Then Validar_Itens_Arquivo_Transferencia(Tela)
+        Else
+            Carregar_Transferencia_Confirmacao()
+        End If
         Dim Ordem_Operacao = Classe_Configuracoes_Filtros_Movimento.Ordem_Detalhe(Detalhe_Operacao_Entrada)
         If Ordem_Operacao = 0 Then Throw New Campo_Obrigatorio_Branco("Operação de Entrada", "Informe a operação de entrada.")
         Dim Ordem_Fornecedor = Controlador_Transferencia.Ordem_Cli_For
@@ -120,11 +162,80 @@ Public Class Classe_Transferencia_Entre_Filiais_Receber_Transferencia
         End If
         Entrada.Gravar_Linha()
 
+        If De_Arquivo Then
+            ' The file's transfer is not a row of this database: nothing to mark; the same file is not taken twice in a row.
+            _Arquivo_Validado = ""
+            Exit Sub
+        End If
+
         With Controlador_Transferencia.Controlador_Saida_Transferencia
             .Linha.Ordem_Movimento_Entrada = CInt(Entrada.Linha.Ordem)
             .Linha.Ordem_Operacao_Entrada = Ordem_Operacao
             .Gravar_Linha()
         End With
+    End Sub
+
+    ''' <summary>
+    ''' Reads the items of the transfer file chosen into the transfer's items (the grid), each product
+    ''' found in this database by its code; the items whose product is not registered here or whose
+    ''' quantity or price is refused are listed in the error, and the file is not taken.
+    ''' </summary>
+    Public Sub Validar_Itens_Arquivo_Transferencia(Tela As System.Windows.Threading.Dispatcher)
+        _Arquivo_Validado = ""
+        Dim Caminho = Caminho_Arquivo.Trim
+        If Caminho = "" Then Throw New Campo_Obrigatorio_Branco("Arquivo", "Informe o arquivo de transferência.")
+        If Not System.IO.File.Exists(Caminho) Then Throw New Campo_Incorreto("Arquivo", "O arquivo de transferência não foi encontrado.")
+        Dim Arquivo As Arquivo_Transferencia
+        Try
+            Arquivo = Arquivo_Transferencia.Ler(Caminho)
+        Catch ex As InvalidOperationException
+            Throw New Campo_Incorreto("Arquivo", "O arquivo não é um arquivo de transferência válido.")
+        End Try
+        If Arquivo.Itens.Count = 0 Then Throw New Campo_Incorreto("Arquivo", "O arquivo de transferência não tem itens.")
+
+        Dim Itens = Controlador_Transferencia.Controlador_Itens
+        Dim Erros As New List(Of String)
+        Dim Lidos As New List(Of Movimento_Item)
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            For Each Linha_Arquivo In Arquivo.Itens
+                Dim Codigo = If(Linha_Arquivo.Codigo, "")
+                Dim Produto = Contexto.Set(Of Prod_Serv)().AsNoTracking().Where(Function(P) P.Codigo = Codigo).Select(Function(P) New With {P.Ordem, P.Nome}).FirstOrDefault()
+                If Produto Is Nothing Then
+                    Erros.Add(Codigo & ": produto não cadastrado nesta base.")
+                    Continue For
+                End If
+                Dim Item = Itens.Instanciar_Linha()
+                With Item.Linha_Banco_Dados
+                    .Ordem_Prod_Serv = CInt(Produto.Ordem)
+                    .Codigo = Codigo
+                    .Nome = Produto.Nome
+                    .Tipo = Linha_Arquivo.Tipo
+                    .Ordem_Cor = Linha_Arquivo.Ordem_Cor
+                    .Ordem_Tamanho = Linha_Arquivo.Ordem_Tamanho
+                    .Ordem_Edicao = Linha_Arquivo.Ordem_Edicao
+                End With
+                Item.Controlador_Movimento_Item = Itens
+                Item.Preco_Unitario = Linha_Arquivo.Preco_Unitario
+                Item.Quantidade = Linha_Arquivo.Quantidade
+                Try
+                    Itens.Validar_Item(Item, True)
+                    Lidos.Add(Item)
+                Catch ex As Exception
+                    Erros.Add(Codigo & ": " & ex.Message)
+                End Try
+            Next
+        End Using
+
+        Dim Mostrar = Sub()
+                          Itens.Inicia_Lista_Editavel()
+                          For Each Item In Lidos
+                              Itens.Lista_Adiciona_Linha(Item)
+                          Next
+                      End Sub
+        If Tela Is Nothing OrElse Tela.CheckAccess() Then Mostrar() Else Tela.Invoke(Mostrar)
+
+        If Erros.Count > 0 Then Throw New Campo_Incorreto("Arquivo", "Itens do arquivo não aceitos:" & vbNewLine & String.Join(vbNewLine, Erros))
+        _Arquivo_Validado = Caminho_Arquivo
     End Sub
 
 #Region "Busca"
