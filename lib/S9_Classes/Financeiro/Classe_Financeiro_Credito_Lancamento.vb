@@ -32,6 +32,22 @@ Public Class Classe_Financeiro_Credito_Lancamento
         MyBase.New(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
     End Sub
 
+    ''' <summary>The filters of the search panel (CreditEntrySearchScreen), applied with the customer and branch chosen.</summary>
+    Public ReadOnly Property Filtro_Busca As New Classe_Financeiro_Credito_Lancamento_Filtro
+
+    ''' <summary>The credit is the company's with a supplier (the supplier screens): the search has no employee filter.</summary>
+    Public Property Credito_Empresa_Com_Fornecedor As Boolean
+
+    ''' <summary>Raised when a search finds no entry.</summary>
+    Public Event Pesquisa_Cancelada()
+
+    ''' <summary>Searches the entries of the filters (Filtro_Busca.Validar first); Pesquisa_Cancelada tells that none was found.</summary>
+    Public Overrides Sub Pesquisar()
+        Filtro_Busca.Validar()
+        MyBase.Pesquisar()
+        If Lista Is Nothing OrElse Lista.Count = 0 Then RaiseEvent Pesquisa_Cancelada()
+    End Sub
+
     ''' <summary>The number of the service order the entry is a deposit of (screens of the service orders).</summary>
     Public Property Numero_Ordem_Servico As String = ""
 
@@ -47,11 +63,11 @@ Public Class Classe_Financeiro_Credito_Lancamento
         Return If(Detalhe.Valor_Salvar Is Nothing OrElse Not IsNumeric(Detalhe.Valor_Salvar), 0, CInt(Detalhe.Valor_Salvar))
     End Function
 
-    ''' <summary>The credit entries of the customer chosen (every customer when none) and of the branch chosen, latest first.</summary>
+    ''' <summary>The credit entries of the customer chosen (every customer when none) and of the branch chosen, that pass Filtro_Busca, latest first.</summary>
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
         Dim Cli_For = Ordem_De(Detalhe_Cli_For)
         Dim Filial = Ordem_De(Detalhe_Filial)
-        Return Contexto_Pesquisa.Set(Of View_Financeiro_Credito)().
+        Return Filtro_Busca.Filtrar(Contexto_Pesquisa.Set(Of View_Financeiro_Credito)()).
             Where(Function(V) (Cli_For = 0 OrElse V.Ordem_Cli_For = Cli_For) AndAlso (Filial = 0 OrElse V.Ordem_Filial = Filial)).
             OrderByDescending(Function(V) V.Data).ThenByDescending(Function(V) V.Ordem)
     End Function
