@@ -174,6 +174,8 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Vendas com Desconto", "Relatorio_Vendas_Desconto", Function() New Tela_Rel_Vendas_Com_Desconto)
         Entrada(SubMenu_Relatorios, "Vendas para Entrega Futura", "Relatorio_Vendas_Entrega_Futura", Function() New Tela_Rel_Venda_Entrega_Futura)
         Entrada(SubMenu_Relatorios, "Comparativo de Vendas x Compras", "Relatorio_Comparativo_Vendas_Compras", Function() New AsyncScreenHost)
+        Entrada(SubMenu_Relatorios, "Pedidos de Venda", "Relatorio_Pedidos_Venda", Function() New Tela_Rel_Pedido_de_Venda)
+        Entrada(SubMenu_Relatorios, "Cobrança de Contas a Receber", "Relatorio_Cobranca", Function() New Tela_Rel_Contas_Receber_Cobranca)
         Entrada(SubMenu_Relatorios, "Saldos dos Caixas", "Relatorio_Saldos_Caixas", Function() New Tela_Rel_Saldo_Caixas)
         Entrada(SubMenu_Relatorios, "Aniversariantes", "Relatorio_Cli_For_Aniversario", Function() New Tela_Rel_Cli_For_Aniversario)
         Entrada(SubMenu_Relatorios, "Análise de Validade de Crédito", "Relatorio_Analise_Validade_Credito", Function() New Tela_Rel_Cli_For_Analise_Validade_Credito)
