@@ -414,7 +414,7 @@ Public Class Tela_NFe_Complementar_Enviar_Varias
             Enviar_Nota(True)
 
         ElseIf Opc = "MENU_EXPORTAR_XML_SUPORTE" Then
-            Exporta_XML_Suporte()
+            Exportar_XML_Suporte()
 
         Else
             Exit Sub

@@ -116,4 +116,15 @@ Public Class View_Movimento_Entrega
         End Set
     End Property
 
+    ''' <summary>The number of the sale's authorised NF-e (0: none yet).</summary>
+    Private _NF_Numero As Integer
+    Public Property NF_Numero As Integer
+        Get
+            Return _NF_Numero
+        End Get
+        Set(value As Integer)
+            SetProperty(_NF_Numero, value)
+        End Set
+    End Property
+
 End Class

@@ -221,6 +221,15 @@ Public Class View_Movimento_Resumo_NFe
         End Set
     End Property
 
+    ''' <summary>The note as the movement's authorised fiscal document: its Ordem once authorised, Nothing before (not stored).</summary>
+    <System.ComponentModel.DataAnnotations.Schema.NotMapped>
+    Public ReadOnly Property Ordem_Documentos_Fiscais As Integer?
+        Get
+            If Ordem = 0 OrElse String.IsNullOrEmpty(Protocolo_Autorizacao) Then Return Nothing
+            Return Ordem
+        End Get
+    End Property
+
     ''' <summary>The screen marked the note to show its DANFE (not stored).</summary>
     Private _Marcada_Visualizacao As Boolean
     <System.ComponentModel.DataAnnotations.Schema.NotMapped>

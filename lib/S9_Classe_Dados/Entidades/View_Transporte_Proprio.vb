@@ -167,13 +167,13 @@ Public Class View_Transporte_Proprio
         End Set
     End Property
 
-    Private _Lista_Movimento_Entrega As List(Of View_Movimento_Entrega)
+    Private _Lista_Movimento_Entrega As System.Collections.ObjectModel.ObservableCollection(Of View_Movimento_Entrega)
     <NotMapped>
-    Public Property Lista_Movimento_Entrega As List(Of View_Movimento_Entrega)
+    Public Property Lista_Movimento_Entrega As System.Collections.ObjectModel.ObservableCollection(Of View_Movimento_Entrega)
         Get
             Return _Lista_Movimento_Entrega
         End Get
-        Set(value As List(Of View_Movimento_Entrega))
+        Set(value As System.Collections.ObjectModel.ObservableCollection(Of View_Movimento_Entrega))
             SetProperty(_Lista_Movimento_Entrega, value)
         End Set
     End Property
