@@ -145,7 +145,7 @@ Public Class Tela_Rel_Analise_Contas_Recebidas_Receber
 
         Controlador.Detalhe_Filial.Selecionar(Tela_Raiz, Tela_Em_Si, "Filiais - Busca", Text_Vendedor, ,
                                               CType(Text_Filial, TextBox).Text, ,
-                                               , , , , , Text_Filial)
+                                               , , , , , , Text_Filial)
 
     End Sub
 #End Region

@@ -201,6 +201,7 @@ Public Class Tela_Rel_Contas_A_Pagar_Pagas
             If Objects IsNot Nothing Then
                 _Controlador.Visualizar_Impressao(Objects, Tela_Raiz, Tela_Em_Si)
             End If
+            btnImprimir.IsEnabled = True
 
 
         Catch ex As S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco
