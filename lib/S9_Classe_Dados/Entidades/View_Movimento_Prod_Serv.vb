@@ -298,6 +298,17 @@ Public Class View_Movimento_Prod_Serv
         End Set
     End Property
 
+    ''' <summary>The item was checked out in the expedition (its whole quantity).</summary>
+    Private _Conferido_Expedicao As Boolean
+    Public Property Conferido_Expedicao As Boolean
+        Get
+            Return _Conferido_Expedicao
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Conferido_Expedicao, value)
+        End Set
+    End Property
+
     Private _Desconto_Maximo As Decimal
     Public Property Desconto_Maximo As Decimal
         Get
