@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The line over an item of the market layout's list of products bought while that item is being changed: it
-''' names the item (the row's Movimento_Item_Saida). ID_UC_Movimento is the identifier of the movement panel the
+''' names the item (the row's Movimento_Item_Saida) and shows only while the item is being edited (Editando). ID_UC_Movimento is the identifier of the movement panel the
 ''' row belongs to, given by the screen's movement controller.
 ''' </summary>
 Public Class UC_Prod_Servico_Alterar_Item

@@ -1,6 +1,7 @@
 ''' <summary>
-''' The editor of an item in the market layout's list of products bought (the row's Movimento_Item_Saida): its
-''' code and name, its quantity, which the item recalculates when changed, its unit price and its total.
+''' The line of an item in the market layout's list of products bought (the row's Movimento_Item_Saida): its
+''' code and name, its quantity, its unit price and its total, as the item holds them while the screen edits it
+''' (double click on the line).
 ''' ID_UC_Movimento is the identifier of the movement panel the row belongs to, given by the screen's movement
 ''' controller.
 ''' </summary>
