@@ -188,6 +188,8 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Contas a Pagar e Pagas", "Relatorio_Contas_Pagar_Pagas", Function() New Tela_Rel_Contas_A_Pagar_Pagas(S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorios_Contas.Analitico))
         Entrada(SubMenu_Relatorios, "Contas a Pagar e Pagas por Fornecedor", "Relatorio_Contas_Pagar_Pagas", Function() New Tela_Rel_Contas_A_Pagar_Pagas(S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorios_Contas.Sintetico))
         Entrada(SubMenu_Relatorios, "Análise de Contas a Receber e Recebidas", "Relatorio_Analise_Contas_Receber", Function() New Tela_Rel_Analise_Contas_Recebidas_Receber)
+        Entrada(SubMenu_Relatorios, "Metas de Vendas", "Relatorio_Metas_Vendas", Function() New Tela_Rel_Metas_Vendas(False))
+        Entrada(SubMenu_Relatorios, "Acompanhar Minha Meta", "Relatorio_Metas_Vendas", Function() New Tela_Rel_Metas_Vendas(True))
         Entrada(SubMenu_Relatorios, "Saldos dos Caixas", "Relatorio_Saldos_Caixas", Function() New Tela_Rel_Saldo_Caixas)
         Entrada(SubMenu_Relatorios, "Aniversariantes", "Relatorio_Cli_For_Aniversario", Function() New Tela_Rel_Cli_For_Aniversario)
         Entrada(SubMenu_Relatorios, "Análise de Validade de Crédito", "Relatorio_Analise_Validade_Credito", Function() New Tela_Rel_Cli_For_Analise_Validade_Credito)
