@@ -85,9 +85,9 @@ Public Class UC_Funcionario_Senha
         If IsNothing(_Funcionario) Then Exit Sub
         If _Funcionario.Apelido = "" Then Exit Sub
 
-        If Senha.Password <> Descrip_Texto2(_Funcionario.Senha) Then
+        If Not S9_Funcoes.Seguranca.Classe_Segurancas.Senha_Confere(_Funcionario.Senha, Senha.Password) Then
             Dim Msg As New Dialogo_Modal With {.Texto = "Senha incorreta."}
-            Exibir(Msg, 100, 0, Nothing, True)
+            Extensoes_Opacidade.Exibir(Msg, 100, 0, Nothing, True)
             Exit Sub
         End If
 

@@ -255,6 +255,10 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Fiscal_SAT, "Trocar Código de Ativação", "SAT_Trocar_Codigo_Ativacao", Function() New Tela_SAT_Trocar_Codigo_Ativacao)
         Entrada(SubMenu_Fiscal_SAT, "Consultar Status", "SAT_Consultar_Status", Function() New Tela_SAT_Consultar_Status)
         Entrada(SubMenu_Fiscal_SAT, "Configurações do SAT", "SAT_Configuracoes", Function() New Tela_SAT_Configuracoes)
+        Entrada(Menu_Principal.Escritorio, "Parâmetros da Impressora Fiscal", "Parametros_Impressora", Function() New Tela_Parametros_Impressora)
+        Entrada(Menu_Principal.Escritorio, "Configuração TEF", "Parametros_Impressora", Function() New Tela_Configuracao_TEF)
+        Entrada(Menu_Principal.Escritorio, "Gerar Arquivo de Configuração da Impressora", "Parametros_Fiscais_Filial", Function() New UC_Fiscal_Gerar_Arq_Config_Impressora)
+        Entrada(Menu_Principal.Escritorio, "Configuração da Fidelidade", "Lancamento_Pontos_Cliente", Function() New Tela_Fidelidade_Configuracao)
     End Sub
 
     ''' <summary>The operations search of one direction with its filter, as the screens that search operations build it.</summary>

@@ -3,9 +3,10 @@ Imports S9_Utilitarios_Dados
 
 ''' <summary>
 ''' The card payment (TEF) settings of the installation: the folder where the TEF manager exchanges its request and
-''' answer files (kept in the general settings, CAMINHO_GERENCIADOR_TEF).
+''' answer files (kept in the general settings, CAMINHO_GERENCIADOR_TEF). The screen's field follows the folder chosen.
 ''' </summary>
 Public Class Classe_Configuracoes_TEF
+    Inherits JaltaRio_Classe_Dados.BindableBase
 
     Private ReadOnly _Configuracoes As New Classe_Configuracoes_Gerais
 
@@ -15,6 +16,7 @@ Public Class Classe_Configuracoes_TEF
         End Get
         Set(value As String)
             _Configuracoes.CAMINHO_GERENCIADOR_TEF = value
+            Envia_Propriedade_Alterada()
         End Set
     End Property
 

@@ -1,0 +1,59 @@
+Imports JaltaRio_Classe_Dados
+Imports S9_Ambiente
+Imports S9_Classe_Dados
+Imports S9_Classes.Convertes
+
+''' <summary>
+''' The settings of the loyalty program, the same for every branch and user: how long the points a customer earns
+''' stay valid (Validade_Pontos), kept as settings (Classe_Configuracoes_Filtros) under CONFIGURACAO_FIDELIDADE.
+''' Pesquisar reads them and opens them for change (Tipo_de_Tela_Enum), Gravar writes them.
+''' </summary>
+Public Class Classe_Configuracoes_Fidelidade
+    Inherits BindableBase
+
+    Private Const Nome_Tela As String = "CONFIGURACAO_FIDELIDADE"
+
+    Private _Dados As Classe_Configuracoes_Filtros
+    Private _Tipo_de_Tela_Enum As Tipo_Tela_Enumerador = Tipo_Tela_Enumerador.Consulta
+
+    ''' <summary>Consulta until the stored settings are read, then Alteracao.</summary>
+    Public Property Tipo_de_Tela_Enum As Tipo_Tela_Enumerador
+        Get
+            Return _Tipo_de_Tela_Enum
+        End Get
+        Private Set(value As Tipo_Tela_Enumerador)
+            SetProperty(_Tipo_de_Tela_Enum, value)
+        End Set
+    End Property
+
+    ''' <summary>How long the points earned stay valid (0: not informed).</summary>
+    Public Property Validade_Pontos As Decimal
+        Get
+            If _Dados Is Nothing Then Return 0D
+            Dim Valor As Decimal
+            If Decimal.TryParse(CStr(If(_Dados.Valor_Campo(NameOf(Validade_Pontos), ""), "")), Globalization.NumberStyles.Number, Globalization.CultureInfo.InvariantCulture, Valor) Then Return Valor
+            Return 0D
+        End Get
+        Set(value As Decimal)
+            If _Dados Is Nothing Then Pesquisar("")
+            _Dados.Valor_Campo(NameOf(Validade_Pontos)) = value.ToString(Globalization.CultureInfo.InvariantCulture)
+            Envia_Propriedade_Alterada()
+        End Set
+    End Property
+
+    ''' <summary>Reads the stored settings (Campos: only these fields, comma separated; empty: all).</summary>
+    Public Sub Pesquisar(Campos As String)
+        _Dados = New Classe_Configuracoes_Filtros(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID, 0, 0, Nome_Tela, If(Campos, ""), True)
+        Envia_Propriedade_Alterada(NameOf(Validade_Pontos))
+        Tipo_de_Tela_Enum = Tipo_Tela_Enumerador.Alteracao
+    End Sub
+
+    ''' <summary>Writes the settings; the validity of the points must be informed.</summary>
+    Public Sub Gravar()
+        If Validade_Pontos <= 0 Then
+            Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Tempo de validade dos pontos", "Informe o tempo de validade dos pontos.")
+        End If
+        _Dados.Gravar_Lista_Sync()
+    End Sub
+
+End Class
