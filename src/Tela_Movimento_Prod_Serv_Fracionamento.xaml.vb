@@ -127,7 +127,7 @@ Public Class Tela_Movimento_Prod_Serv_Fracionamento : Inherits JaltaRioControls.
         Dim SearchScreen = New Tela_Busca_ProdServ_Avancada(Tipo_Busca_Avancada_Prod_Serv.Produto, True, _
                                                            "Estilo_Borda_Externa_Movimento", _
                                                      "Estilo_Expander_Busca_Movimento", "", True, New UC_Texto_Adicional_Busca_Avancada_2, False)
-        CType(SearchScreen.Controlador, Classe_ProdServ).Controlador_Filtro.Limpar_Propriedades()
+        SearchScreen.Controlador.Controlador_Filtro.Limpar_Propriedades()
         With SearchScreen.Controlador.Controlador_Filtro_Busca_Avancada
             .Tipo_Normal = True
             .Tipo_Grade = False

@@ -100,6 +100,7 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Cad_ProdServ, "Manutenção de Séries", "Prod_Serv", Function() New Tela_Manutencao_Series)
         Entrada(SubMenu_Cad_ProdServ, "Recuperar Remarcação de Preços (XML)", "Remarcacao_Precos", Function() New Tela_Recuperar_Remarcacao_Preco_XML)
         Entrada(SubMenu_Cad_ProdServ, "Cálculo do Preço de Venda - Simplificado", "Calcula_Preco_Venda_Simplificado", Function() New Tela_Calculo_Preco_Venda_Simplificado)
+        Entrada(Menu_Principal.Movimento, "Fracionamento de Produtos", "Fracionamento_Produtos", Function() New Tela_Movimento_Prod_Serv_Fracionamento)
 
         Dim Item_Informacoes As New JaltaRioMenu_Principal_Item With {.Header = "Informações"}
         AddHandler Item_Informacoes.Click, Sub() Menu_Principal.Exibindo_Informacoes = True
