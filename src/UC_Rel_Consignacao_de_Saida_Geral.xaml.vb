@@ -64,7 +64,7 @@ Partial Public Class ConsignacaoSaidaGeralView
 
         ' A new search screen is built on every click. Assigning it to the WithEvents field moves
         ' the Terminou_Pesquisa handler to the new instance.
-        _Tela_Busca_Cliente = New Tela_Busca_Simples(Of S9DbContext, Cli_For, Cli_For_Movimento, Classe_Cli_For, Tela_Cli_For)(Parametro_Busca_Simples, {"Busca_Simples_CliFor", "Busca_Media_CliFor", "Busca_Completa_CliFor"}, "Estilo_Expander_Busca_Movimento", "Estilo_Borda_Externa_Movimento", "Nome", Formulario_Busca,,,,,,, "", "Últimos Acessados",, True,, False, Versao_Shop.Pdv, New Classe_Cli_For(True), , , "",)
+        _Tela_Busca_Cliente = New Tela_Busca_Simples(Of S9DbContext, Cli_For, Cli_For_Movimento, Classe_Cli_For, Tela_Cli_For)(Parametro_Busca_Simples, {"Busca_Simples_CliFor", "Busca_Media_CliFor", "Busca_Completa_CliFor"}, "Estilo_Expander_Busca_Movimento", "Estilo_Borda_Externa_Movimento", "Nome", Formulario_Busca,,,,,, "", "Últimos Acessados",, True,, False, Versao_Shop.Pdv, New Classe_Cli_For(True), , , "",)
 
         ' Photos are searched only in the full layout, both for the initial layout and after each
         ' template switch.
