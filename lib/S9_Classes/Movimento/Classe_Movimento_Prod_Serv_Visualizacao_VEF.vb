@@ -85,10 +85,12 @@ Public Class Classe_Movimento_Prod_Serv_Visualizacao_VEF
         Dim Itens As List(Of Item_VEF)
         Using Contexto As New S9DbContext(S9DbContext.Conexao)
             Dim Consulta = From M In Contexto.Set(Of Movimento)()
+                           Join V In Contexto.Set(Of View_Movimento_Pesquisa)() On V.Ordem_Movimento Equals M.Ordem
+                           Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
                            Join P In Contexto.Set(Of View_Movimento_Prod_Serv)() On P.Ordem_Movimento Equals M.Ordem
                            Group Join C In Contexto.Set(Of Cli_For)() On C.Ordem Equals M.Ordem_Cli_For Into Clientes = Group
                            From C In Clientes.DefaultIfEmpty()
-                           Where M.Tipo_Operacao = Tipo_VEF AndAlso (Ordem_Filial = 0 OrElse M.Ordem_Filial = Ordem_Filial) AndAlso
+                           Where O.Tipo = Tipo_VEF AndAlso (Ordem_Filial = 0 OrElse M.Ordem_Filial = Ordem_Filial) AndAlso
                                  M.Data >= Inicio AndAlso M.Data < Fim AndAlso
                                  (M.Situacao_VEF Is Nothing OrElse (M.Situacao_VEF <> Concluido AndAlso M.Situacao_VEF <> Cancelado)) AndAlso
                                  Not P.Linha_Excluida
