@@ -261,6 +261,7 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Escritorio, "Configuração TEF", "Parametros_Impressora", Function() New Tela_Configuracao_TEF)
         Entrada(Menu_Principal.Escritorio, "Gerar Arquivo de Configuração da Impressora", "Parametros_Fiscais_Filial", Function() New UC_Fiscal_Gerar_Arq_Config_Impressora)
         Entrada(Menu_Principal.Escritorio, "Configuração da Fidelidade", "Lancamento_Pontos_Cliente", Function() New Tela_Fidelidade_Configuracao)
+        Entrada(SubMenu_Fiscal_SAT, "Atualizar SAT", "SAT_Atualizar", Function() New Tela_SAT_Atualizar)
     End Sub
 
     ''' <summary>The operations search of one direction with its filter, as the screens that search operations build it.</summary>

@@ -63,6 +63,11 @@ Public Class Dispositivo_SAT
         Throw New InvalidOperationException(SEM_SAT)
     End Function
 
+    ''' <summary>Asks the device to update its basic software from the tax authority; returns the device's answer.</summary>
+    Public Function Atualizar_Software_SAT(Codigo_Ativacao As String) As String
+        Throw New InvalidOperationException(SEM_SAT)
+    End Function
+
     ''' <summary>Sends the network settings (XML) to the device; returns the device's answer.</summary>
     Public Function Configurar_Interface_De_Rede(Codigo_Ativacao As String, XML_Configuracao As String) As String
         Throw New InvalidOperationException(SEM_SAT)
