@@ -68,58 +68,6 @@ Partial Public Class Tela_NFe_Complementar_Busca
 
 End Class
 
-Partial Public Class Tela_NFe_Complementar_Enviar_Varias
-
-    Private Overloads Async Function Exportar_E_Enviar(ByVal SomenteExportar As Boolean) As System.Threading.Tasks.Task
-        If DataGrid_NFe.SelectedItems.Count > 0 Then
-            Await DirectCast(Controlador, Classe_Movimento_NFe).Enviar_NFe_Selecionadas(SomenteExportar, Nothing)
-
-            ' The log is written only after sending or exporting finishes. It is not written if
-            ' that call throws.
-            Call Grava_Log("NFe(s) complementar(es) " & If(SomenteExportar, "exportada(s)", "enviada(s)"), Funcoes_Util_Dados.Tipo_Log.Outros)
-        Else
-            Call Exibir_Dialogo(Titulo:="Atenção", Mensagem:=IIf(DataGrid_NFe.SelectedItem Is Nothing, "Selecione pelo menos uma NF-e.", "Esta nota já foi exportada/enviada."))
-        End If
-    End Function
-
-    Private Async Sub Exportar_XML_Suporte()
-        If DataGrid_NFe.SelectedItem Is Nothing Then
-            Call Exibir_Dialogo("Atenção", "Selecione uma NF-e para exportar.", Nothing, False)
-            Exit Sub
-        End If
-
-        ' This is logged before Encontra_Movimento_Selecionado, using Item_Selecionado as it
-        ' stands.
-        Call Gravar_Log_V2("Exportou XML para NFe Complementar de Sequência " & DirectCast(Controlador, Classe_Movimento_NFe).Item_Selecionado.Sequencia & ". Chave de acesso " & DirectCast(Controlador, Classe_Movimento_NFe).Item_Selecionado.Chave_Acesso)
-
-        Await DirectCast(Controlador, Classe_Movimento_NFe).Encontra_Movimento_Selecionado()
-
-        Call DirectCast(Controlador, Classe_Movimento_NFe).Exporta_XML(Enumerador.Movimento.NFe.Tipo_XML.Suporte)
-    End Sub
-
-    Private Async Sub B_Distribuicao_Click(ByVal sender As Object, ByVal e As RoutedEventArgs)
-        Dim Botao As JaltaRioButton = DirectCast(e.OriginalSource, JaltaRioButton)
-
-        ' The button caption picks the XML type. Any caption other than "Cancelamento" exports the
-        ' normal distribution XML.
-        If Botao.Content = "Cancelamento" Then
-            ' The selected movement is looked up before logging, so the log reads Item_Selecionado
-            ' after the lookup. The support export logs before its lookup.
-            Await DirectCast(Controlador, Classe_Movimento_NFe).Encontra_Movimento_Selecionado()
-
-            Call Gravar_Log_V2("Exportou XML de Distribuição de cancelamento da Sequência " & DirectCast(Controlador, Classe_Movimento_NFe).Item_Selecionado.Sequencia & ". Chave de acesso " & DirectCast(Controlador, Classe_Movimento_NFe).Item_Selecionado.Chave_Acesso)
-            Call DirectCast(Controlador, Classe_Movimento_NFe).Exporta_XML(Enumerador.Movimento.NFe.Tipo_XML.Distribuicao_Cancelamento)
-        Else
-            Await DirectCast(Controlador, Classe_Movimento_NFe).Encontra_Movimento_Selecionado()
-
-            Call Gravar_Log_V2("Exportou XML de Distribuição da Sequência " & DirectCast(Controlador, Classe_Movimento_NFe).Item_Selecionado.Sequencia & ". Chave de acesso " & DirectCast(Controlador, Classe_Movimento_NFe).Item_Selecionado.Chave_Acesso)
-            Call DirectCast(Controlador, Classe_Movimento_NFe).Exporta_XML(Enumerador.Movimento.NFe.Tipo_XML.Distribuicao)
-        End If
-    End Sub
-
-
-End Class
-
 Partial Public Class NfeDestinadasScreen
 
 End Class
