@@ -136,6 +136,7 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Movimento, "Cartões - Junta em Lote", "Lancamento_Contas_Receber", Function() New Tela_Financeiro_Minha_Lista_Junta_Lote(New S9_Classes.Classe_Financeiro_Contas_Manutencao_Cartao_Lote_v2(S9_Ambiente.Enumerador.Financeiro.Pagar_Receber.Receber, S9_Ambiente.Enumerador.Financeiro.Tela_De_Origem.Cartao)))
         Entrada(Menu_Principal.Movimento, "Identificação de Lançamentos Bancários", "Lancamento_Contas_Receber", Function() New BankAccountIdentificationScreen)
         Entrada(Menu_Principal.Movimento, "Emissão de Carnês com Código de Barras", "Lancamento_Contas_Receber", Function() New Tela_Emissao_Carne_Codigo_Barras)
+        Entrada(Menu_Principal.Movimento, "Conciliação Bancária", "Contas_Bancarias", Function() New Tela_Financeiro_Conciliacao_Bancaria)
         Entrada(Menu_Principal.Movimento, "Reimpressão de Recibos", "Recibo_Reimpressao", Function() New Tela_Financeiro_Recibo_Reimpressao)
         Entrada(Menu_Principal.Movimento, "Transferir Crédito entre Clientes", "Transferir_Credito_Cliente", Function() New Tela_Transferir_Credito_Cli_For(S9_Ambiente.Enumerador.Financeiro.Tipo_Tela_Lancamento_Credito.Cliente))
         Entrada(Menu_Principal.Movimento, "Transferir Crédito entre Fornecedores", "Transferir_Credito_Fornecedor", Function() New Tela_Transferir_Credito_Cli_For(S9_Ambiente.Enumerador.Financeiro.Tipo_Tela_Lancamento_Credito.Fornecedor))

@@ -1,3 +1,4 @@
+Imports System.ComponentModel.DataAnnotations.Schema
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
@@ -140,5 +141,53 @@ Public Class Financeiro_Contas_Bancarias_Lancamentos
             SetProperty(_Tela_Origem, value)
         End Set
     End Property
+
+    ''' <summary>When the entry was last changed.</summary>
+    Private _Data_Alteracao As Date?
+    Public Property Data_Alteracao As Date?
+        Get
+            Return _Data_Alteracao
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data_Alteracao, value)
+        End Set
+    End Property
+
+    ''' <summary>The user who wrote the entry.</summary>
+    Private _Ordem_Usuario_Gravacao As Integer
+    Public Property Ordem_Usuario_Gravacao As Integer
+        Get
+            Return _Ordem_Usuario_Gravacao
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Usuario_Gravacao, value)
+        End Set
+    End Property
+
+    ''' <summary>The value of the entry (Valor), as the statement screens name it.</summary>
+    <NotMapped>
+    Public Property Valor_Lancamento As Decimal
+        Get
+            Return Valor
+        End Get
+        Set(value As Decimal)
+            Valor = value
+        End Set
+    End Property
+
+    ''' <summary>The branch whose cash flow the entry counts in (Ordem_Filial).</summary>
+    <NotMapped>
+    Public Property Ordem_Filial_Fluxo As Integer
+        Get
+            Return Ordem_Filial
+        End Get
+        Set(value As Integer)
+            Ordem_Filial = value
+        End Set
+    End Property
+
+    ''' <summary>When written as new, a money coming in also makes an open account to receive of the value, with no customer yet, for the identification of bank entries.</summary>
+    <NotMapped>
+    Public Property Gera_Conta_Nao_Identificada As Boolean
 
 End Class

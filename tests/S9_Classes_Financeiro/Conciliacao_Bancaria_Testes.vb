@@ -1,0 +1,29 @@
+Imports S9_Classes
+Imports Xunit
+
+Public Class Conciliacao_Bancaria_Testes
+
+    Private Shared Function Linha_E(Data As String, Centavos As String, Sinal As Char, Historico As String, Documento As String) As String
+        Return "0010001300001E".PadRight(142) & Data & Centavos.PadLeft(18, "0"c) & Sinal & "000".PadRight(7) & Historico.PadRight(25) & Documento.PadRight(39)
+    End Function
+
+    <Fact>
+    Public Sub Linha_Do_Extrato_Casa_Com_O_Lancamento_Gravado_E_A_Que_Sobra_Fica_Para_Lancar()
+        Dim Extrato = Classe_Nexxera.Ler_Linhas({"00100000         2".PadRight(240),
+                                                 Linha_E("05032026", "15050", "C"c, "DEPOSITO", "123"),
+                                                 Linha_E("06032026", "2000", "D"c, "TARIFA", "")})
+        Assert.Equal(2, Extrato.Count)
+        Assert.Equal(150.5D, Extrato(0).Valor)
+        Assert.Equal(-20D, Extrato(1).Valor)
+        Assert.Equal(#3/5/2026#, Extrato(0).Data_Lancamento.Value)
+
+        Dim Gravado As New Nexx_Lanca_Bancario_Tela With {.Ordem = 9, .Valor_Lancamento = 150.5D, .Numero_Documento = "123", .Lancado = True}
+        Dim Juntos = Classe_Nexxera.Casar({Gravado}, Extrato)
+
+        Assert.True(Gravado.Consolidado)
+        Assert.Equal(2, Juntos.Count)
+        Assert.False(Juntos(1).Lancado)
+        Assert.Equal("TARIFA", Juntos(1).Descricao)
+    End Sub
+
+End Class
