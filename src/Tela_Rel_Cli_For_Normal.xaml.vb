@@ -86,7 +86,7 @@ Partial Public Class Tela_Rel_Cli_For_Normal
         End If
 
         'Exibe a tela de Espera
-        Modulo_Animacoes.Exibir_Tela(Tela_Espera, Tela_Raiz, Tela_Em_Si, False, 100, 0, True, AddressOf StartFadeInAsync, Nothing, True, Nothing)
+        Modulo_Animacoes.Exibir_Tela(Tela_Espera, Tela_Raiz, Tela_Em_Si, False, 100, 0, True, AddressOf FocusAndOpenReports, Nothing, True, Nothing)
 
     End Sub
 

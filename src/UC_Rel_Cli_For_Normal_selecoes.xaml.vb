@@ -39,7 +39,7 @@ Public Class UC_Rel_Cli_For_Normal_selecoes
     Private Sub Text_Vendedor_Clicou_Lupa(sender As Object, e As RoutedEventArgs) Handles Text_Vendedor.Clicou_Lupa
         Dim _Configuracao_Filtro As Classe_Configuracoes_Filtros_Funcionarios
 
-        With New Tela_Busca_Simples(Of S9DbContext, Funcionarios, Funcionarios, Classe_Funcionarios, Tela_Funcionarios)("Funcionários - Busca", {"Busca_Simples_Funcionarios", "Busca_Media_Funcionarios", "Busca_Completa_Funcionarios"}, Tela_Funcionarios_Busca_Filtro:=New Tela_Funcionarios_Busca_Filtro, Versao_Tela:=Modulo_Controle_Acesso.USR, Classe_Utilizar_Busca:=New Classe_Funcionarios, Titulo_Area_Rapida:=Tela_Funcionarios.Titulo_Area_Rapida)
+        With New Tela_Busca_Simples(Of S9DbContext, Funcionarios, Funcionarios, Classe_Funcionarios, Tela_Funcionarios)("Funcionários - Busca", {"Busca_Simples_Funcionarios", "Busca_Media_Funcionarios", "Busca_Completa_Funcionarios"}, UserControl_Filtro:=New Tela_Funcionarios_Busca_Filtro, Controlador:=New Classe_Funcionarios)
 
             _Configuracao_Filtro = .Controlador.Controlador_Filtro
             ' The filter is cleared first so settings from an earlier search don't carry over.
