@@ -5,22 +5,6 @@ Imports S9_Classe_Dados
 Imports S9_Ambiente
 
 Public Class UC_Cotacao_Compra_Gerar_Pedido
-    Private _Tela_Pai As Tela_Cotacao_Compra
-    Public Property Tela_Pai As Tela_Cotacao_Compra
-        Get
-            Return _Tela_Pai
-        End Get
-        Set(value As Tela_Cotacao_Compra)
-            _Tela_Pai = value
-        End Set
-    End Property
-
-    Private Sub Operacao_Busca_Clicou_Lupa(sender As System.Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles Operacao_Busca.Clicou_Lupa
-        Tela_Pai.Controlador_Cotacao.Detalhe_Operacao_Entrada.Selecionar(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Operações de Entrada - Busca", Data_Prev,
-        Nothing, Operacao_Busca.Text, Nothing, Nothing, Nothing, "", Nothing, Nothing, New System.Windows.Thickness(200, 70, 200, 70),
-        Operacao_Busca, False, False, Ambiente.Estilo_Borda_Fundo_Modulos.Com_Borda, Nothing, 0, True, True, True, "")
-    End Sub
-
     Private Sub Button_Gerar_Pedido_Click(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles Button_Gerar_Pedido.Click
         ' Runs before any state changes, so non-Corporate editions keep the previous run's
         ' description list untouched.
@@ -88,10 +72,6 @@ Public Class UC_Cotacao_Compra_Gerar_Pedido
 
         Tela_Pai.Controlador_Cotacao.Lista_Descricao_Sequencia.Clear()
 
-    End Sub
-
-    Private Sub Remover_Espera_Pai()
-        Tela_Pai.Remove_Espera_Circular(Sub() Button_Gerar_Pedido.Focus())
     End Sub
 
 End Class
