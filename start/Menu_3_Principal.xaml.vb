@@ -235,6 +235,7 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Aviso aos Clientes", "Relatorio_Aviso_Clientes", Function() New Tela_Rel_Aviso_Clientes)
         Entrada(SubMenu_Relatorios, "Pedido ao Fornecedor", "Relatorio_Pedido_Fornecedor", Function() New Tela_Rel_Pedido_Fornecedor)
         Entrada(SubMenu_Relatorios, "Clientes e Fornecedores", "Relatorio_Clientes_Fornecedores", Function() New Tela_Rel_Cli_For_Normal)
+        Entrada(SubMenu_Relatorios, "Distribuição de Mercadorias", "Relatorio_Distribuicao", Function() New Tela_Rel_Distribuicao)
         Entrada(SubMenu_Relatorios, "Vendas por Cliente", "Relatorio_Vendas_Por_Cliente", Function() New Tela_Relatorio_Vendas_Por_Cliente)
         Entrada(SubMenu_Relatorios, "Tipos de Venda", "Relatorio_Vendas", Function() New Tela_Rel_Vendas(S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorio_Venda_Compra.Vendas))
         Entrada(SubMenu_Relatorios, "Curva ABC de Clientes", "Relatorio_Venda_Cliente_ABC", Function() New Tela_Rel_Venda_Cliente_ABC)
