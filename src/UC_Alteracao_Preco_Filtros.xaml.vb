@@ -314,12 +314,7 @@ Partial Public Class UC_Alteracao_Preco_Filtros
                                        Busca_Pesquisa1,
                                        Busca_Fornecedor.Text,
                                        New Thickness(30, 25, 30, 25),
-                                         Busca_Fornecedor,
-                                         Travar_Pesquisa:=False,
-                                         Selecionar_Ao_Inserir:=True,
-                                         Reconstruir_Pesquisa:=True,
-                                         Selecionar_Ao_Abrir_Varios_Registros:=True,
-                                         Abrir_Automatico_Se_Vazio:=True)
+                                         Busca_Fornecedor)
 
     End Sub
 
@@ -369,14 +364,14 @@ Partial Public Class UC_Alteracao_Preco_Filtros
     ''' the previous WithEvents instance.
     ''' </summary>
     Private Sub Produto_Clicou_Lupa() Handles Busca_Produto.Clicou_Lupa
-        _Pesquisa_Prod_Serv = New Tela_Busca_ProdServ_Avancada(Tipo_Busca:=S9_Classes.Tipo_Busca_Avancada_Prod_Serv.Produto_Avancada,
-                                                               Usar_Consulta_2:=True,
-                                                               Estilo_Borda_Externa:="Estilo_Borda_Externa_Cadastro",
-                                                               Tipo_Pesquisa_Expander:="Estilo_Expander_Busca_Cadastro",
-                                                               Nome_Pesquisa:="",
-                                                               Nao_Enviar_Primeira_Pesquisa:=False,
-                                                               Tela_Adicional:=New UC_Texto_Adicional_Busca_Avancada_2,
-                                                               Enviar_Tela_Primeiro_Plano:=False)
+        _Pesquisa_Prod_Serv = New Tela_Busca_ProdServ_Avancada(Tipo:=S9_Classes.Tipo_Busca_Avancada_Prod_Serv.Produto_Avancada,
+                                                               Habilitar_Selecao:=True,
+                                                               Nome_Estilo_Borda_Externa:="Estilo_Borda_Externa_Cadastro",
+                                                               Nome_Estilo_Expander_Busca:="Estilo_Expander_Busca_Cadastro",
+                                                               Tela:="",
+                                                               Habilita_Opcoes_Filtros:=False,
+                                                               UC_Filtro_Simples:=New UC_Texto_Adicional_Busca_Avancada_2,
+                                                               Desconsiderar_Filtros_Gravados:=False)
 
         _Pesquisa_Prod_Serv.UC_Botoes_Adicionais.Visibility = Visibility.Collapsed
         ' This clears the general filter. The advanced filter is then set through
@@ -412,11 +407,7 @@ Partial Public Class UC_Alteracao_Preco_Filtros
                                        Busca_Classe,
                                        Busca_Produto.Text,
                                        New Thickness(60, 60, 60, 60),
-                                         Busca_Produto,
-                                         Travar_Pesquisa:=False,
-                                         Selecionar_Ao_Inserir:=True,
-                                         Reconstruir_Pesquisa:=True,
-                                         Selecionar_Ao_Abrir_Varios_Registros:=0)
+                                         Busca_Produto)
     End Sub
 
     Private Sub _Pesquisa_Prod_Serv_Terminou_Pesquisa(Cancelado As Boolean, Entidade_Selecionada As S9_Classes.Linha_Pesquisa_Avancada_Prod_Serv) Handles _Pesquisa_Prod_Serv.Terminou_Pesquisa

@@ -95,7 +95,7 @@ Public Class UC_Alteracao_Preco_Geral
     Private Async Sub Mostrar_Produtos()
         Dim Tempo_Espera As Integer = -1
 
-        Tela_Pai.Parent_Tela.Habilita_Espera(Tempo_Espera)
+        Tela_Pai.Insere_Espera_Circular()
 
         Call Preparar_Dados()
 
@@ -114,6 +114,7 @@ Public Class UC_Alteracao_Preco_Geral
         ' Rebuilds the product list before the headers are filled, since the table names are read
         ' from the new list controller.
         Call Tela_Pai.Controlador.Inicializa_Controlador_Lista_Produtos(Tela_Pai.Controlador.Controlador_Filtro)
+        JaltaRio_Funcoes.Visibilidade.SetVisibilidade_Atual(DataGrid_Produtos, Visibility.Visible)
 
         TextBlock_Nome_Tabela1.Text = Tela_Pai.Controlador.Controlador_Lista_Produtos.Retorna_Nome_Tabela_Preco(Tela_Pai.Controlador.Controlador_Filtro.Ordem_Tabela_Preco1)
 
