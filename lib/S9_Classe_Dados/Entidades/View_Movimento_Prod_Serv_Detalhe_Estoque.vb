@@ -1,3 +1,4 @@
+Imports System.ComponentModel.DataAnnotations.Schema
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
@@ -26,25 +27,13 @@ Public Class View_Movimento_Prod_Serv_Detalhe_Estoque
         End Set
     End Property
 
-    Private _Lista_Utilizados_Lotes As String
-    Public Property Lista_Utilizados_Lotes As String
-        Get
-            Return _Lista_Utilizados_Lotes
-        End Get
-        Set(value As String)
-            SetProperty(_Lista_Utilizados_Lotes, value)
-        End Set
-    End Property
+    ''' <summary>The lots chosen for the quantity delivered now.</summary>
+    <NotMapped>
+    Public Property Lista_Utilizados_Lotes As New List(Of View_Movimento_Prod_Serv_Lote)
 
-    Private _Lista_Utilizados_Series As String
-    Public Property Lista_Utilizados_Series As String
-        Get
-            Return _Lista_Utilizados_Series
-        End Get
-        Set(value As String)
-            SetProperty(_Lista_Utilizados_Series, value)
-        End Set
-    End Property
+    ''' <summary>The serial numbers chosen for the quantity delivered now.</summary>
+    <NotMapped>
+    Public Property Lista_Utilizados_Series As New List(Of View_Movimento_Prod_Serv_Serie)
 
     Private _Nome_Prod_Serv As String
     Public Property Nome_Prod_Serv As String
@@ -56,12 +45,14 @@ Public Class View_Movimento_Prod_Serv_Detalhe_Estoque
         End Set
     End Property
 
-    Private _Nova_Entrega As String
-    Public Property Nova_Entrega As String
+    Private _Nova_Entrega As Decimal
+    ''' <summary>The quantity delivered (or cancelled) now, typed in the grid.</summary>
+    <NotMapped>
+    Public Property Nova_Entrega As Decimal
         Get
             Return _Nova_Entrega
         End Get
-        Set(value As String)
+        Set(value As Decimal)
             SetProperty(_Nova_Entrega, value)
         End Set
     End Property
@@ -133,6 +124,44 @@ Public Class View_Movimento_Prod_Serv_Detalhe_Estoque
         End Get
         Set(value As String)
             SetProperty(_Tipo_Prod_Serv, value)
+        End Set
+    End Property
+
+    ''' <summary>The future-delivery sale of the item (Movimento.Ordem) and its customer.</summary>
+    Public Property Ordem_Movimento As Integer
+    Public Property Ordem_Cli_For As Integer
+    Public Property Nome_Fornecedor_Cliente As String
+    Public Property Complemento As String
+    Public Property Data_Hora As Date?
+    Public Property Codigo_Cor As String
+    Public Property Nome_Cor As String
+    Public Property Codigo_Tamanho As String
+    Public Property Nome_Tamanho As String
+    Public Property Codigo_Edicao As String
+    Public Property Nome_Edicao As String
+    Public Property Valor_Un As Decimal
+    ''' <summary>The quantity sold.</summary>
+    Public Property Quantidade As Decimal
+
+    Private _Qtd_Entregue As Decimal
+    ''' <summary>What was delivered of the item so far.</summary>
+    Public Property Qtd_Entregue As Decimal
+        Get
+            Return _Qtd_Entregue
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Qtd_Entregue, value)
+        End Set
+    End Property
+
+    Private _Qtd_Falta_Entregar As Decimal
+    ''' <summary>What is still to deliver of the item (neither delivered nor cancelled).</summary>
+    Public Property Qtd_Falta_Entregar As Decimal
+        Get
+            Return _Qtd_Falta_Entregar
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Qtd_Falta_Entregar, value)
         End Set
     End Property
 

@@ -1,0 +1,58 @@
+Imports S9_Ambiente.Enumerador.Movimento
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports S9_Excecao.Excecoes.Validacao
+Imports Xunit
+
+Public Class Entrega_VEF_Testes
+
+    Private Shared Function Codigo(Situacao As Situacao_VEF) As String
+        Return CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Situacao))
+    End Function
+
+    <Fact>
+    Public Sub Entrega_Parcial_Soma_Ao_Entregue_E_Baixa_O_Que_Falta()
+        Dim Item = New View_Movimento_Prod_Serv With {.Ordem = 1, .Codigo = "P1", .Quantidade = 5D}
+        Dim Outro = New View_Movimento_Prod_Serv With {.Ordem = 2, .Codigo = "P2", .Quantidade = 2D, .Estoque_Efetivado = 1D}
+        Dim Itens = {Item, Outro}
+
+        Classe_Movimento_Prod_Serv_VEF.Registrar("", Itens, Item, 2D, True)
+
+        Assert.Equal(2D, Item.Estoque_Efetivado)
+        Assert.Equal(3D, Classe_Movimento_Prod_Serv_VEF.Falta_Entregar(Codigo(Situacao_VEF.Aberto), Item))
+        Assert.Equal(1D, Classe_Movimento_Prod_Serv_VEF.Falta_Entregar(Codigo(Situacao_VEF.Aberto), Outro))
+        Assert.Equal(Codigo(Situacao_VEF.Aberto), Classe_Movimento_Prod_Serv_VEF.Situacao_Final(Itens))
+    End Sub
+
+    <Fact>
+    Public Sub Quantidade_Acima_Do_Que_Falta_E_Recusada()
+        Dim Item = New View_Movimento_Prod_Serv With {.Ordem = 1, .Codigo = "P1", .Quantidade = 5D, .Estoque_Efetivado = 4D}
+
+        Assert.Throws(Of Campo_Incorreto)(Sub() Classe_Movimento_Prod_Serv_VEF.Registrar("", {Item}, Item, 2D, True))
+        Assert.Equal(4D, Item.Estoque_Efetivado)
+    End Sub
+
+    <Fact>
+    Public Sub Venda_Sem_Nada_Entregue_E_Cancelada_E_Com_Entrega_E_Concluida()
+        Dim Item = New View_Movimento_Prod_Serv With {.Ordem = 1, .Codigo = "P1", .Quantidade = 3D}
+        Classe_Movimento_Prod_Serv_VEF.Registrar("", {Item}, Item, 3D, False)
+        Assert.Equal(0D, Item.Estoque_Efetivado)
+        Assert.Equal(Codigo(Situacao_VEF.Cancelado), Classe_Movimento_Prod_Serv_VEF.Situacao_Final({Item}))
+
+        Dim Entregue = New View_Movimento_Prod_Serv With {.Ordem = 2, .Codigo = "P1", .Quantidade = 3D, .Estoque_Efetivado = 1D}
+        Classe_Movimento_Prod_Serv_VEF.Registrar("", {Entregue}, Entregue, 2D, False)
+        Assert.Equal(Codigo(Situacao_VEF.Concluido), Classe_Movimento_Prod_Serv_VEF.Situacao_Final({Entregue}))
+    End Sub
+
+    <Fact>
+    Public Sub Entrega_Agrupada_Vai_Primeiro_Para_A_Venda_Mais_Antiga()
+        Dim Antiga = New View_Movimento_Prod_Serv_Detalhe_Estoque With {.Ordem = 1, .Qtd_Falta_Entregar = 2D}
+        Dim Nova = New View_Movimento_Prod_Serv_Detalhe_Estoque With {.Ordem = 2, .Qtd_Falta_Entregar = 4D}
+
+        Dim Partes = Classe_Movimento_Prod_Serv_VEF.Distribuir(3D, {Antiga, Nova})
+
+        Assert.Equal(2D, Partes(Antiga))
+        Assert.Equal(1D, Partes(Nova))
+    End Sub
+
+End Class
