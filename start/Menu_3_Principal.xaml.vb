@@ -100,6 +100,7 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Cad_ProdServ, "Manutenção de Séries", "Prod_Serv", Function() New Tela_Manutencao_Series)
         Entrada(SubMenu_Cad_ProdServ, "Recuperar Remarcação de Preços (XML)", "Remarcacao_Precos", Function() New Tela_Recuperar_Remarcacao_Preco_XML)
         Entrada(SubMenu_Cad_ProdServ, "Cálculo do Preço de Venda - Simplificado", "Calcula_Preco_Venda_Simplificado", Function() New Tela_Calculo_Preco_Venda_Simplificado)
+        Entrada(SubMenu_Cad_ProdServ, "Alteração de Preços", "Alteracao_Preco", Function() New Tela_Alteracao_Preco)
         Entrada(Menu_Principal.Movimento, "Fracionamento de Produtos", "Fracionamento_Produtos", Function() New Tela_Movimento_Prod_Serv_Fracionamento)
 
         Dim Item_Informacoes As New JaltaRioMenu_Principal_Item With {.Header = "Informações"}
@@ -145,6 +146,8 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Movimento, "Sangria de Caixa", "Sangria_Caixa", Function() New Tela_Caixa_Sangria_v2(S9_Ambiente.Enumerador.Financeiro.Tela_De_Origem.Caixa, Ambiente.Filial_Atual.Instancia.Ordem, Ambiente.Caixa_Atual.Ordem))
         Entrada(Menu_Principal.Movimento, "Ordem de Serviço: Lançamento", "Ordem_Servico_Lancamento", Function() New Tela_Movimento_Ordem_Servico_Lancamento(S9_Classes.Classe_Saida_Tela_Ordem_Servico_Lancamento.Enumerador_Tela_Ordem_Servico_Lancamento.Serviços))
         Entrada(Menu_Principal.Movimento, "Ordem de Serviço: Configurações Gerais", "Configuracoes_Gerais_OS", Function() If(Ambiente.Fiscal.Geral.Executando_Fiscal, New Tela_Movimento_Ordem_Servico_Configuracoes_Gerais_Fiscal, New Tela_Movimento_Ordem_Servico_Configuracoes_Gerais))
+        Entrada(Menu_Principal.Movimento, "Entrega Futura: Entregar Itens", "Saidas", Function() New Tela_Movimento_Prod_Serv_VEF(True))
+        Entrada(Menu_Principal.Movimento, "Entrega Futura: Cancelamento", "Saidas", Function() New Tela_Movimento_Prod_Serv_VEF(False))
         Entrada(Menu_Principal.Escritorio, "Documentos - Busca", "Documentos", Function() New Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.View_Documentos, S9_Classe_Dados.View_Documentos, S9_Classes.Classe_Documentos, DocumentRegistrationScreen)("Documentos - Busca", {"Busca_Simples"}, "", "Estilo_Borda_Externa_Escritorio", "Titulo", New Tela_Documento_Cadastro_Busca_Filtro, Nothing, Nothing, False, False, Nothing, "", "Últimos Acessados", Nothing, True, Nothing, False, Ambiente.Versao_Shop.Normal))
         Entrada(Menu_Principal.Escritorio, "Configuração de Impressoras", "Configuracao_Impressoras", Function() New Tela_Configuracao_Impressoras)
         Entrada(Menu_Principal.Escritorio, "Parâmetros Fiscais da Filial", "Parametros_Fiscais_Filial", Function() New UC_Fiscal_Gravar_Config_Filial)
