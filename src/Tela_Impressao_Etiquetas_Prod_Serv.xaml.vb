@@ -170,6 +170,7 @@ Public Class Tela_Impressao_Etiquetas_Prod_Serv
     End Sub
 
     Async Private Sub Pesquisar()
+        Await Pesquisar_Etiquetas()
     End Sub
 
     Private Sub _DChecker_DirtyChanged(sender As DependencyObject, e As DirtyChangedEventArgs) Handles _DChecker.DirtyChanged
@@ -192,6 +193,7 @@ Public Class Tela_Impressao_Etiquetas_Prod_Serv
           Dim Espera_Circular As Espera_Circular
           Espera_Circular = Modulo_Animacoes.Exibir_Espera(Me.Tela_Raiz)
           Await Controlador.Gerar()
+          Me.B_Gerar.IsEnabled = True
           ' When the wait overlay closes, focus goes back to the Gerar button.
           Modulo_Animacoes.Ocultar_Tela(Espera_Circular, , , True, AddressOf B_Gerar.Focus)
       End Sub
@@ -209,6 +211,7 @@ Public Class Tela_Impressao_Etiquetas_Prod_Serv
           Dim Espera_Circular As Espera_Circular
           Espera_Circular = Modulo_Animacoes.Exibir_Espera(Me.Tela_Raiz)
           Await Controlador.Imprimir()
+          Me.B_Imprimir.IsEnabled = True
 
           Modulo_Animacoes.Ocultar_Tela(Espera_Circular, , , True, Sub() B_Imprimir.Focus())
       End Sub

@@ -100,7 +100,7 @@ Partial Class EmployeeSearchScreen
                                                                    "Estilo_Expander_Busca_Movimento",
                                                                    , ,
                                                                    New UC_Texto_Adicional_Busca_Avancada_2)
-        _Pesquisa_ProdServ.UserControl_Filtro.Tipo_Item.IsEnabled = False
+        CType(_Pesquisa_ProdServ.UserControl_Filtro, UC_ProdServ_Busca_Avancada_Filtro_Consulta_2).Tipo_Item.IsEnabled = False
         _Pesquisa_ProdServ.Abrir_Selecao(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_em_Si, Me, Busca_Codigo_Prod_Serv.Text)
         _Pesquisa_ProdServ.Label_Titulo.Text = "Produtos - Consulta 2"
         _Pesquisa_ProdServ.Controlador.Controlador_Filtro_Busca_Avancada.Tipo_Prod_Serv = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Classes.Classe_ProdServ_Filtros_Avancados.Tipo_Item.Serv)
@@ -138,8 +138,8 @@ Partial Class EmployeeSearchScreen
                                                                 , ,
                                                                 False,
                                                                 False,
-                                                                Ultimo_Acessado_CliFor:=True,
-                                                                Versao:=S9_Ambiente.Ambiente.Versao_Shop.S9_Retaguarda)
+                                                                Ultimos_Acessados_Titulo:="Últimos Acessados",
+                                                                Versao_Shop:=S9_Ambiente.Ambiente.Versao_Shop.S9_Retaguarda)
 
         With _Pesquisa_Fornecedor_Cliente
             ' Any template change turns photo search on. At first it is on only for the full

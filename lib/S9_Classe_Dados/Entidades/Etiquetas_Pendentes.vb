@@ -196,4 +196,14 @@ Public Class Etiquetas_Pendentes
         End Set
     End Property
 
+    Private _Data_Validade_Lote As Date?
+    Public Property Data_Validade_Lote As Date?
+        Get
+            Return _Data_Validade_Lote
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data_Validade_Lote, value)
+        End Set
+    End Property
+
 End Class
