@@ -101,6 +101,7 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Cad_ProdServ, "Recuperar Remarcação de Preços (XML)", "Remarcacao_Precos", Function() New Tela_Recuperar_Remarcacao_Preco_XML)
         Entrada(SubMenu_Cad_ProdServ, "Cálculo do Preço de Venda - Simplificado", "Calcula_Preco_Venda_Simplificado", Function() New Tela_Calculo_Preco_Venda_Simplificado)
         Entrada(SubMenu_Cad_ProdServ, "Alteração de Preços", "Alteracao_Preco", Function() New Tela_Alteracao_Preco)
+        Entrada(SubMenu_Cad_ProdServ, "Impressão de Etiquetas", "Etiquetas_Prod_Serv", Function() New Tela_Impressao_Etiquetas_Prod_Serv)
         Entrada(Menu_Principal.Movimento, "Fracionamento de Produtos", "Fracionamento_Produtos", Function() New Tela_Movimento_Prod_Serv_Fracionamento)
 
         Dim Item_Informacoes As New JaltaRioMenu_Principal_Item With {.Header = "Informações"}
