@@ -35,7 +35,7 @@ Partial Public Class Tela_Rel_Produtos_Comprar
 
             Dim acao As String = "Imprimiu relatório - " & Ex_Enumeradores.Ler_Nome([Enum]:=Controlador.Tipo_Relatorio)
 
-            Escrever(Modulo:=S9_Classe_Dados.Util.Log.Enum.Modulo.Servicos_Telas, Tela:=S9_Classe_Dados.Util.Log.Enum.Telas.Tela_Rel_Produtos_Comprar, Acao:=S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir_Relatorio, Observacao:=acao)
+            Escrever(Modulo:=S9_Classe_Dados.Util.Log.Enum.Modulo.Servicos_Telas, Telas:=S9_Classe_Dados.Util.Log.Enum.Telas.Tela_Rel_Produtos_Comprar, Acao:=S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimir_Relatorio, Descricao:=acao)
 
         Catch ex As Campo_Obrigatorio_Branco
 

@@ -154,7 +154,7 @@ Public Class UC_Rel_Produtos_Sem_Movimentacao_Geral
 
         Controle_Situcao = Me
 
-        Controle_Situcao.Animar_Altura(CInt(Controle_Situcao.ActualHeight), CInt(_Pesquisa_Fornecedor.Altura_Minima), Nothing, 100, 0,
+        Modulo_Animacoes.Animar_Altura(Controle_Situcao, CInt(Controle_Situcao.ActualHeight), CInt(_Pesquisa_Fornecedor.Altura_Minima), Nothing, 100, 0,
                                        Sub()
                                            ' Once the animation finishes, the final height is
                                            ' assigned directly so the panel keeps it.
@@ -166,7 +166,7 @@ Public Class UC_Rel_Produtos_Sem_Movimentacao_Geral
         ' The selection is opened only when the width animation completes, after the panel has
         ' begun growing to 900 wide. The host window is resized only when it is a
         ' JaltaRioJanela_Host; any other window keeps its size.
-        Controle_Situcao.Animar_Largura(CInt(Controle_Situcao.ActualWidth), CInt(_Pesquisa_Fornecedor.Largura_Minima), Nothing, 100, 0,
+        Modulo_Animacoes.Animar_Largura(Controle_Situcao, CInt(Controle_Situcao.ActualWidth), CInt(_Pesquisa_Fornecedor.Largura_Minima), Nothing, 100, 0,
                                         Sub()
                                             ' The opacity starts at 0 so the screen stays
                                             ' invisible until Exibir is called on it.
@@ -201,11 +201,11 @@ Public Class UC_Rel_Produtos_Sem_Movimentacao_Geral
 
         ' The panel shrinks back to Tela_Raiz's minimum size whether the search was cancelled or
         ' confirmed.
-        Controle_Situcao.Animar_Altura(CInt(Controle_Situcao.ActualHeight), CInt(Tela_Pai.Tela_Raiz.MinHeight), Nothing, 100, 0,
+        Modulo_Animacoes.Animar_Altura(Controle_Situcao, CInt(Controle_Situcao.ActualHeight), CInt(Tela_Pai.Tela_Raiz.MinHeight), Nothing, 100, 0,
                                        Sub()
                                            Controle_Situcao.Height = Tela_Pai.Tela_Raiz.MinHeight
                                        End Sub, True)
-        Controle_Situcao.Animar_Largura(CInt(Controle_Situcao.ActualWidth), CInt(Tela_Pai.Tela_Raiz.MinWidth), Nothing, 100, 0,
+        Modulo_Animacoes.Animar_Largura(Controle_Situcao, CInt(Controle_Situcao.ActualWidth), CInt(Tela_Pai.Tela_Raiz.MinWidth), Nothing, 100, 0,
                                         Sub()
                                             Controle_Situcao.Width = Tela_Pai.Tela_Raiz.MinWidth
                                         End Sub, True)

@@ -33,6 +33,9 @@ Public Class Dialogo
     ''' <summary>Run after the dialog has closed (after Dialogo_Concluido).</summary>
     Public Delegate Sub CallBack_Opcional()
 
+    ''' <summary>No callback: what a dialog is given when nothing is to run after it.</summary>
+    Public Shared ReadOnly Null_CallBack_Opcional As CallBack_Opcional = Nothing
+
     Public Event Dialogo_Concluido(Dialogo As Dialogo, e As Dialogo_Concluido_EventArgs)
 
     ''' <summary>Text of the button chosen ("" while the dialog is open or when it was closed without a choice).</summary>

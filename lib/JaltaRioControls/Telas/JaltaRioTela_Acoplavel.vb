@@ -305,8 +305,12 @@ Public Class JaltaRioTela_Acoplavel
         End If
     End Sub
 
-    ''' <summary>Closes the screen: takes it out of the work area or closes its window.</summary>
+    ''' <summary>While True the screen is busy (saving, printing ...) and is not closed.</summary>
+    Public Property Ocupado As Boolean
+
+    ''' <summary>Closes the screen: takes it out of the work area or closes its window; not while it is Ocupado.</summary>
     Public Sub Fechar()
+        If Ocupado Then Return
         If Acoplado AndAlso Menu_Pai IsNot Nothing Then
             Menu_Pai.Remover_Tela(Me)
         ElseIf _Janela_Host IsNot Nothing Then
