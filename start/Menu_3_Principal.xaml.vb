@@ -257,6 +257,8 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Vendas de Produtos por Cliente", "Relatorio_Vendas_Produtos_Cliente", Function() New Tela_Rel_Vendas_De_Produtos_Por_Cliente)
         Entrada(SubMenu_Relatorios, "Encomendas", "Relatorio_Encomendas", Function() New Tela_Rel_Encomendas)
         Entrada(SubMenu_Relatorios, "Extratos de Clientes e Fornecedores", "Relatorio_Documentos", Function() New Tela_Rel_Documentos)
+        Entrada(SubMenu_Relatorios, "Produtos a Comprar", "Relatorio_Produtos_Comprar", Function() New Tela_Rel_Produtos_Comprar)
+        Entrada(SubMenu_Relatorios, "Produtos sem Movimentação", "Relatorio_Produtos_Sem_Movimentacao", Function() New Tela_Rel_Produtos_Sem_Movimentacao)
         Menu_Principal.Movimento.Items.Add(SubMenu_Fiscal_SAT)
         Entrada(SubMenu_Fiscal_SAT, "Exportar XML do SAT", "SAT_Exportar_XML", Function() New Tela_SAT_Exportar_XML)
         Entrada(SubMenu_Fiscal_SAT, "Extrair Log", "SAT_Log", Function() New Tela_SAT_Log)
