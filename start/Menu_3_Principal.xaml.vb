@@ -17,6 +17,7 @@ Public Class Menu_3_Principal
     Public ReadOnly Property SubMenu_Cad_Relatorios_CliFor_Cred_Cli As New JaltaRioMenu_Principal_Item With {.Name = "SubMenu_Cad_Relatorios_CliFor_Cred_Cli", .Header = "Créditos de Clientes"}
     Public ReadOnly Property SubMenu_Relatorios As New JaltaRioMenu_Principal_Item With {.Name = "SubMenu_Relatorios", .Header = "Relatórios"}
     Public ReadOnly Property SubMenu_Fiscal_SAT As New JaltaRioMenu_Principal_Item With {.Name = "SubMenu_Fiscal_SAT", .Header = "SAT"}
+    Public ReadOnly Property SubMenu_Escritorio_Bridge As New JaltaRioMenu_Principal_Item With {.Name = "SubMenu_Escritorio_Bridge", .Header = "Bridge"}
 
     Private Sub Menu_3_Principal_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         Menu_Principal.Conteudo_Inicial = New Menu_UC_Boas_Vindas
@@ -266,6 +267,31 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Escritorio, "Gerar Arquivo de Configuração da Impressora", "Parametros_Fiscais_Filial", Function() New UC_Fiscal_Gerar_Arq_Config_Impressora)
         Entrada(Menu_Principal.Escritorio, "Configuração da Fidelidade", "Lancamento_Pontos_Cliente", Function() New Tela_Fidelidade_Configuracao)
         Entrada(SubMenu_Fiscal_SAT, "Atualizar SAT", "SAT_Atualizar", Function() New Tela_SAT_Atualizar)
+        Entrada(Menu_Principal.Cadastros, "Mensagens por Cidade / Estado - Busca", "Mensagens_Cidade_Estado", Function() New Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Mensagem_Cidade_Estado, S9_Classe_Dados.Mensagem_Cidade_Estado, S9_Classes.Classe_Mensagem_Cidade_Estado, Tela_Mensagem_Cidade_Estado)("Mensagens por Cidade / Estado - Busca", {"Busca_Simples_Mensagem_Cidade_Estado"}, "", "Estilo_Borda_Externa_Cadastro", "Mensagem", Nothing, Nothing, Nothing, False, False, Nothing, "", "Últimos Acessados", Nothing, True, Nothing, False, Ambiente.Versao_Shop.Todas))
+        Entrada(Menu_Principal.Movimento, "Contagem de Estoque - Busca", "Contagem_Estoque", Function() New Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Contagem_Estoque, S9_Classe_Dados.Contagem_Estoque_Detalhe, S9_Classes.Classe_Contagem_Estoque, Tela_Contagem_Estoque)("Contagem de Estoque - Busca", {"Busca_Simples_Contagem_Estoque"}, "Estilo_Expander_Busca_Movimento", "Estilo_Borda_Externa_Movimento", "Descricao", New StockCountFilterScreen, Nothing, Nothing, False, False, New Tela_Contagem_Estoque_Busca_Filtro_Simples, "", "Últimos Acessados", Nothing, True, Nothing, False, Ambiente.Versao_Shop.Todas))
+        Entrada(SubMenu_Cad_ProdServ, "Composição de Produtos", "Composicao_Produtos", Function() New Tela_Industria_Composicao_Produtos)
+        Entrada(Menu_Principal.Movimento, "Agrupamento de Sequências", "Agrupamento_Sequencias", Function() New Tela_Agrupamento_Sequencias)
+        Entrada(Menu_Principal.Movimento, "NFC-e: Endereços dos WebServices", "NFCe_WebServices", Function() New Tela_NFe_Webservices(S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFCe))
+        Entrada(SubMenu_Fiscal_SAT, "Consultar SAT", "SAT_Consultar", Function() New Tela_SAT_Consultar)
+        Entrada(SubMenu_Fiscal_SAT, "Bloquear SAT", "SAT_Bloquear", Function() New Tela_SAT_Bloquear)
+        Entrada(SubMenu_Fiscal_SAT, "Desbloquear SAT", "SAT_Desbloquear", Function() New Tela_SAT_Desbloquear)
+        Entrada(Menu_Principal.Escritorio, "Mala Direta - Impressão de Etiquetas", "Mala_Direta_Etiquetas", Function() New Tela_MalaDireta_Impressao_Etiquetas)
+        Menu_Principal.Escritorio.Items.Add(SubMenu_Escritorio_Bridge)
+        Entrada(SubMenu_Escritorio_Bridge, "Exportar Movimentação", "Bridge_Exportar_Movimentacao", Function() New Tela_Bridge_Exportar_Movimentacao)
+        Entrada(SubMenu_Escritorio_Bridge, "Importar Cadastros", "Bridge_Importar_Cadastro", Function() New Tela_Bridge_Importar_Cadastro)
+        Entrada(SubMenu_Escritorio_Bridge, "Importar Estoque", "Bridge_Importar_Estoque", Function() New Tela_Bridge_Importar_Estoque)
+        Entrada(SubMenu_Escritorio_Bridge, "Importar Movimentação", "Bridge_Importar_Movimentacao", Function() New Tela_Bridge_Importar_Movimentacao)
+        Entrada(SubMenu_Escritorio_Bridge, "Parâmetros", "Bridge_Parametros", Function() New Tela_Bridge_Parametros)
+        Entrada(SubMenu_Escritorio_Bridge, "Séries das Filiais", "Bridge_Series_Filiais", Function() New Tela_Bridge_Series_Filiais)
+
+        ' Changing one's own password: the password screen in its voluntary mode, for the user of this session.
+        Dim Item_Trocar_Senha As New JaltaRioMenu_Principal_Item With {.Header = "Trocar Senha"}
+        AddHandler Item_Trocar_Senha.Click, Sub(s, a)
+                                                a.Handled = True
+                                                Dim Tela As New Tela_Redefinir_Senha(Menu_Principal, Nothing, Tela_Redefinir_Senha.Tipo_Tela_Senha.Trocar_Senha, Ambiente.Usuario_Atual.Instancia.Ordem) With {.Owner = Me}
+                                                Tela.ShowDialog()
+                                            End Sub
+        Menu_Principal.Escritorio.Items.Add(Item_Trocar_Senha)
     End Sub
 
     ''' <summary>The operations search of one direction with its filter, as the screens that search operations build it.</summary>
