@@ -90,7 +90,7 @@ Partial Public Class Tela_Rel_Prod_Serv_Catalogo
                     ' The shortcut respects the button's enabled state, so Ctrl+P cannot print
                     ' while the button is disabled.
                     If btnImprimir.IsEnabled Then
-                        btnImprimir_Click()
+                        btnImprimir_Click(Nothing, Nothing)
                     End If
                 Else
                     e.Handled = False
@@ -219,7 +219,7 @@ Partial Public Class Tela_Rel_Prod_Serv_Catalogo
 
         ' A new search screen is built on every click. Assigning the WithEvents field moves the
         ' Terminou_Pesquisa handler to the new instance.
-        _Pesquisa_Fornecedor = New Tela_Busca_Simples(Of S9DbContext, Cli_For, Cli_For_Movimento, Classe_Cli_For, Tela_Cli_For)("Fornecedores - Busca", {"Busca_Simples_CliFor", "Busca_Media_CliFor", "Busca_Completa_CliFor"}, "", "", "Nome", New CustomerSupplierSearchFilterView(), padraoOrdem:="Últimos Acessados") With {
+        _Pesquisa_Fornecedor = New Tela_Busca_Simples(Of S9DbContext, Cli_For, Cli_For_Movimento, Classe_Cli_For, Tela_Cli_For)("Fornecedores - Busca", {"Busca_Simples_CliFor", "Busca_Media_CliFor", "Busca_Completa_CliFor"}, "", "", "Nome", New CustomerSupplierSearchFilterView(), Ultimos_Acessados_Titulo:="Últimos Acessados") With {
                 .Controlador = New Classe_Cli_For(False, False)
         }
 
@@ -245,7 +245,7 @@ Partial Public Class Tela_Rel_Prod_Serv_Catalogo
             .Registros_Pagina = 3
         End With
 
-        _Pesquisa_Fornecedor.Abrir_Selecao(Tela_Raiz, Tela_Em_Si, Text_Fornecedor, Text_Fornecedor.Text, New Thickness(30, 25, 30, 25), Text_Fornecedor, chanfrarBorda:=Botoes_Controle_Tela.Mostrar_Chanfro)
+        _Pesquisa_Fornecedor.Abrir_Selecao(Tela_Raiz, Tela_Em_Si, Text_Fornecedor, Text_Fornecedor.Text, New Thickness(30, 25, 30, 25), Text_Fornecedor, Mostrar_Chanfro:=Botoes_Controle_Tela.Mostrar_Chanfro)
         _Pesquisa_Fornecedor.Exibir()
 
     End Sub
@@ -275,7 +275,7 @@ Partial Public Class Tela_Rel_Prod_Serv_Catalogo
 
     Private Sub Text_Prod_Serv_Clicou_Lupa(sender As Object, e As RoutedEventArgs) Handles Text_Prod_Serv.Clicou_Lupa
 
-        _Tela_Busca = New Tela_Busca_Simples(Of S9DbContext, Prod_Serv, Prod_Serv_Busca, Classe_ProdServ, Tela_ProdServ)("Produtos e Serviços - Busca", {"Busca_Simples_ProdServ", "Busca_Media_ProdServ", "Busca_Completa_ProdServ"}, "", "", "Nome", New Tela_ProdServ_Busca_Filtro(), Nothing, Nothing, False, False, New UC_ProdServ_Filtro_Texto_Adicional(), padraoOrdem:="Últimos Acessados") With {
+        _Tela_Busca = New Tela_Busca_Simples(Of S9DbContext, Prod_Serv, Prod_Serv_Busca, Classe_ProdServ, Tela_ProdServ)("Produtos e Serviços - Busca", {"Busca_Simples_ProdServ", "Busca_Media_ProdServ", "Busca_Completa_ProdServ"}, "", "", "Nome", New Tela_ProdServ_Busca_Filtro(), Nothing, Nothing, False, False, New UC_ProdServ_Filtro_Texto_Adicional(), Ultimos_Acessados_Titulo:="Últimos Acessados") With {
             .Controlador = New Classe_ProdServ(False, False)
         }
 

@@ -48,7 +48,7 @@ Public Class UC_Rel_Prod_Serv_Catalogo_Produtos_Geral
         Dim Controle_Filtro_Busca_Avancada As Classe_ProdServ_Filtros_Avancados
 
         Tela_Lupa = New Tela_Busca_ProdServ_Avancada(Tipo_Busca_Avancada_Prod_Serv.Filtro_Padrao, True, "Estilo_Borda_Externa_Cadastro", "Estilo_Expander_Busca_Cadastro", "", False, New UC_Texto_Adicional_Busca_Avancada_2, True)
-        Tela_Lupa.Configurar(Tela_Pai.Menu_Pai, Tela_Pai.Item_Pai, "Produtos e Serviços - Busca Avançada", False)
+        Tela_Lupa.Configurar(Tela_Pai.Menu_Pai, Tela_Pai.Item_Anterior, "Produtos e Serviços - Busca Avançada", False)
 
         ' CType throws if UC_Botoes_Adicionais is not this type.
         CType(Tela_Lupa.UC_Botoes_Adicionais, UC_ProdServ_Busca_Avancada_Botoes_Adicionais).Visibility = Visibility.Collapsed
