@@ -260,6 +260,7 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Extratos de Clientes e Fornecedores", "Relatorio_Documentos", Function() New Tela_Rel_Documentos)
         Entrada(SubMenu_Relatorios, "Produtos a Comprar", "Relatorio_Produtos_Comprar", Function() New Tela_Rel_Produtos_Comprar)
         Entrada(SubMenu_Relatorios, "Produtos sem Movimentação", "Relatorio_Produtos_Sem_Movimentacao", Function() New Tela_Rel_Produtos_Sem_Movimentacao)
+        Entrada(SubMenu_Relatorios, "Catálogo de Produtos", "Relatorio_Catalogo", Function() New Tela_Rel_Prod_Serv_Catalogo)
         Menu_Principal.Movimento.Items.Add(SubMenu_Fiscal_SAT)
         Entrada(SubMenu_Fiscal_SAT, "Exportar XML do SAT", "SAT_Exportar_XML", Function() New Tela_SAT_Exportar_XML)
         Entrada(SubMenu_Fiscal_SAT, "Extrair Log", "SAT_Log", Function() New Tela_SAT_Log)
