@@ -18,7 +18,7 @@ Partial Public Class Tela_Rel_Acompanhamento_Estoque
     ''' Runs the query, opens the report and logs the print. On a validation failure it marks the
     ''' named field and passes it to the dialog for focus.
     ''' </summary>
-    Private Async Sub btnImprimir_Click(sender As Object, e As RoutedEventArgs) Handles btnImprimir.Click
+    Private Async Sub btnImprimir_Click(sender As Object, e As RoutedEventArgs)
 
         ' Nothing until a catch branch matches. An unmatched field name passes Nothing as the
         ' dialog's focus target.

@@ -58,6 +58,7 @@ Public Class Tela_Rel_Acompanhamento_Estoque
         If MessageBox.Show("Deseja realmente imprimir o relatório?", "Atenção", MessageBoxButton.YesNo, MessageBoxImage.Information) = Windows.MessageBoxResult.No Then Exit Sub
 
         btnImprimir.Focus()
+        btnImprimir_Click(btnImprimir, Nothing)
     End Sub
 
 
@@ -152,7 +153,7 @@ Public Class Tela_Rel_Acompanhamento_Estoque
     Private Sub Text_Fornecedor_Clicou_Lupa(sender As Object, e As RoutedEventArgs) Handles Text_Fornecedor.Clicou_Lupa
         ' A new panel is built on every click; assigning the WithEvents field moves the
         ' Terminou_Pesquisa handler to this instance.
-        _Pesquisa_Fornecedor = New Tela_Busca_Simples(Of S9DbContext, Cli_For, Cli_For_Movimento, Classe_Cli_For, Tela_Cli_For)("Fornecedores - Busca", New String() {"Busca_Simples_CliFor", "Busca_Media_CliFor", "Busca_Completa_CliFor"}, "Estilo_Expander_Busca_Movimento", "Estilo_Borda_Externa_Movimento", "Nome", New CustomerSupplierSearchFilterView, , , False, False, , , "Últimos Acessados",,,, Ambiente.Versao_Shop.Movimento, New Classe_Cli_For(False, True, "Relatório de Acampanhamento de Estoque"))
+        _Pesquisa_Fornecedor = New Tela_Busca_Simples(Of S9DbContext, Cli_For, Cli_For_Movimento, Classe_Cli_For, Tela_Cli_For)("Fornecedores - Busca", New String() {"Busca_Simples_CliFor", "Busca_Media_CliFor", "Busca_Completa_CliFor"}, "Estilo_Expander_Busca_Movimento", "Estilo_Borda_Externa_Movimento", "Nome", New CustomerSupplierSearchFilterView, , , False, False, , , "Últimos Acessados", Versao_Shop:=Ambiente.Versao_Shop.Movimento, Controlador:=New Classe_Cli_For(False, True, "Relatório de Acampanhamento de Estoque"))
         ' Photo search is on only in the "Busca_Completa_CliFor" layout; this name must match the
         ' entry in the layout array above.
         AddHandler _Pesquisa_Fornecedor.Alterou_Template, Sub(send As Object, Nome_Template As String)
@@ -231,7 +232,7 @@ Public Class Tela_Rel_Acompanhamento_Estoque
 
 #Region "Produtos"
     Private Sub Text_Produtos_Clicou_Lupa(sender As Object, e As Clicou_LupaEventArgs) Handles Text_Produtos.Clicou_Lupa
-        _Pesquisa_Prod_Serv = New Tela_Busca_Simples(Of S9DbContext, Prod_Serv, Prod_Serv_Busca, Classe_ProdServ, Tela_ProdServ)("Produtos - Busca", New String() {"Busca_Simples_ProdServ", "Busca_Media_ProdServ", "Busca_Completa_ProdServ"}, "Estilo_Expander_Busca_Movimento", "Estilo_Borda_Externa_Movimento", "Nome", New Tela_ProdServ_Busca_Filtro, , , False, False, New UC_ProdServ_Filtro_Texto_Adicional, , "Últimos Acessados",,,, Ambiente.Versao_Shop.Movimento, New Classe_ProdServ(False))
+        _Pesquisa_Prod_Serv = New Tela_Busca_Simples(Of S9DbContext, Prod_Serv, Prod_Serv_Busca, Classe_ProdServ, Tela_ProdServ)("Produtos - Busca", New String() {"Busca_Simples_ProdServ", "Busca_Media_ProdServ", "Busca_Completa_ProdServ"}, "Estilo_Expander_Busca_Movimento", "Estilo_Borda_Externa_Movimento", "Nome", New Tela_ProdServ_Busca_Filtro, , , False, False, New UC_ProdServ_Filtro_Texto_Adicional, , "Últimos Acessados", Versao_Shop:=Ambiente.Versao_Shop.Movimento, Controlador:=New Classe_ProdServ(False))
 
         ' Every product type is included except services, so service items cannot be picked as the
         ' product filter.
