@@ -32,7 +32,7 @@ Partial Public Class UC_Calculo_Preco_Venda_Completo_Selecoes
         ' This first overlay has no animation callback and a translucent dark colour (alpha 100 of
         ' 255). It sits behind the popup shown when fields are missing.
         _Espera_Circular = New Espera_Circular
-        Tela_Pai.Add_Espera_Circular(_Espera_Circular, Me.Tela_Em_Si, Nothing, Color.FromArgb(100, 30, 30, 30), Nothing, Nothing, Nothing, 0, 1)
+        Tela_Pai.Insere_Espera_Circular()
 
         ' Each missing field adds one message, and a filled field adds an empty string. If both
         ' fields are blank, the popup lists both messages one after the other; if both are filled,
@@ -49,6 +49,7 @@ Partial Public Class UC_Calculo_Preco_Venda_Completo_Selecoes
             _Dialogo_Popup_Content.Popular(Falta_Campos, _Dialogo_Popup, 230, Nothing, Nothing, "Popup_Erro")
             _Dialogo_Popup.Popular(Tela_Pai.Tela_Raiz, Tela_Em_Si, Titulo, SubTitulo, Nothing, _Dialogo_Popup_Content, 195, Nothing, Nothing, Nothing, Nothing, 426, 1)
             _Dialogo_Popup.B_Confirmar.Focus()
+            AddHandler _Dialogo_Popup.Fechado, Sub() Tela_Pai.Remove_Espera_Circular()
 
             Exit Sub
 
@@ -57,11 +58,16 @@ Partial Public Class UC_Calculo_Preco_Venda_Completo_Selecoes
         ' A second overlay, this one animated, replaces the reference before the product search
         ' starts.
         _Espera_Circular = New Espera_Circular
-        Tela_Pai.Add_Espera_Circular(_Espera_Circular, Me.Tela_Em_Si, AddressOf _Espera_Circular.Animar)
+        Tela_Pai.Remove_Espera_Circular()
+        Tela_Pai.Insere_Espera_Circular()
 
         ' The search runs on a worker thread so the waiting animation keeps moving on the UI
         ' thread. Any screen update inside Pesquisa_Produtos must go through the dispatcher.
         Await Task.Run(Sub() Tela_Pai.Controlador.Pesquisa_Produtos())
+        Tela_Pai.Remove_Espera_Circular()
+        CType(Tela_Pai.Slider_Menu.Items(1), JaltaRioSliderItem).IsEnabled = True
+        Tela_Pai.Slider_Menu.Seleciona_UserControl(Of CompleteSalePriceTable)(Nothing, Nothing)
+        CType(Tela_Pai.Slider_Menu.Items(0), JaltaRioSliderItem).IsEnabled = False
     End Sub
 
     Private Sub Busca_Classe_Clicou_Lupa(sender As Object, e As RoutedEventArgs) Handles Busca_Classe.Clicou_Lupa
@@ -190,7 +196,7 @@ Partial Public Class UC_Calculo_Preco_Venda_Completo_Selecoes
 
         ' The filter is cleared before the fixed settings below are applied. Reordering these
         ' steps would let the reset undo them.
-        CType(_Pesquisa_Prod_Serv.Controlador, Classe_ProdServ).Controlador_Filtro.Limpar_Propriedades()
+        _Pesquisa_Prod_Serv.Controlador.Controlador_Filtro.Limpar_Propriedades()
 
 
         _Pesquisa_Prod_Serv.Controlador.Controlador_Filtro_Busca_Avancada.Tipo_Prod_Serv = Ex_Enumeradores.Ler_Codigo(Classe_ProdServ_Filtros_Avancados.Tipo_Item.Produto)
