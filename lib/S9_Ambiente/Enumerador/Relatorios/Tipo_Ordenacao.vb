@@ -1,8 +1,9 @@
 Namespace Enumerador.Relatorios
 
     Public Enum Tipo_Ordenacao
-        Decrescente
-        Crescente
+        ' Adicional: the SQL direction of the order.
+        <Enumerador(0, "Decrescente", "DESC")> Decrescente
+        <Enumerador(1, "Crescente", "ASC")> Crescente
     End Enum
 
 End Namespace
