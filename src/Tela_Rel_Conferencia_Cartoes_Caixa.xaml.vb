@@ -62,7 +62,7 @@ Partial Public Class Tela_Rel_Conferencia_Cartoes_Caixa : Inherits JaltaRioTela_
         ' with AddHandler. The lookup panel is matched by exact type, and if none is found no
         ' resizing is wired.
         Dim _Busca_Basico_Filiais As Tela_Busca_Basicos(Of S9_Classe_Dados.Filiais, S9_Classe_Dados.Filiais) = _
-            CType((From Telas As UIElement In Tela_Raiz.Children.Cast(Of Object)() _
+            CType((From Telas As UIElement In Tela_Raiz.Children.Cast(Of UIElement)() _
                    Where Telas.GetType = GetType(Tela_Busca_Basicos(Of S9_Classe_Dados.Filiais, S9_Classe_Dados.Filiais)) _
                    Select Telas).FirstOrDefault, Tela_Busca_Basicos(Of S9_Classe_Dados.Filiais, S9_Classe_Dados.Filiais))
 
@@ -174,7 +174,7 @@ Partial Public Class Tela_Rel_Conferencia_Cartoes_Caixa : Inherits JaltaRioTela_
         ' This local hides the WithEvents field of the same name. The panel is matched by
         ' exact type, and if none is found no resizing is wired.
         Dim _Busca_Basico_Caixas As Tela_Busca_Basicos(Of S9_Classe_Dados.Caixas, S9_Classe_Dados.Caixas) = _
-            CType((From Telas As UIElement In Tela_Raiz.Children.Cast(Of Object)() _
+            CType((From Telas As UIElement In Tela_Raiz.Children.Cast(Of UIElement)() _
                    Where Telas.GetType = GetType(Tela_Busca_Basicos(Of S9_Classe_Dados.Caixas, S9_Classe_Dados.Caixas)) _
                    Select Telas).FirstOrDefault, Tela_Busca_Basicos(Of S9_Classe_Dados.Caixas, S9_Classe_Dados.Caixas))
 

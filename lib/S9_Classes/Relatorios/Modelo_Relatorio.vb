@@ -39,6 +39,8 @@ Public Class Modelo_Relatorio
     Public Property Quebrar_Pagina As Boolean
     ''' <summary>Pages are printed lying (landscape).</summary>
     Public Property Paisagem As Boolean
+    ''' <summary>The margins of the page, in hundredths of an inch (none: the report's own).</summary>
+    Public Property Margens As System.Drawing.Printing.Margins
 
     ''' <summary>Adds a column and returns the layout, so the columns can be listed in one statement.</summary>
     Public Function Coluna(Campo As String, Titulo As String, Optional Formato As String = "", Optional Somar As Boolean = False) As Modelo_Relatorio

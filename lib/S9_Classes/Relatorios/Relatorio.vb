@@ -108,7 +108,7 @@ Public Module Relatorio
     ''' </summary>
     Public Function Montar_Documento(Lista As IEnumerable, Modelo As Modelo_Relatorio) As FlowDocument
         Dim Documento As New FlowDocument With {.FontFamily = New Media.FontFamily("Segoe UI"), .FontSize = 11,
-                                                .PagePadding = New Thickness(40), .ColumnWidth = Double.PositiveInfinity,
+                                                .PagePadding = If(Modelo.Margens Is Nothing, New Thickness(40), Espessura(Modelo.Margens)), .ColumnWidth = Double.PositiveInfinity,
                                                 .PageWidth = If(Modelo.Paisagem, 1122, 793), .PageHeight = If(Modelo.Paisagem, 793, 1122)}
 
         Dim Topo As New Paragraph With {.Margin = New Thickness(0, 0, 0, 4)}
@@ -169,6 +169,11 @@ Public Module Relatorio
         End If
         Documento.Blocks.Add(New Paragraph(New Run(Linhas.Count & If(Linhas.Count = 1, " registro", " registros"))) With {.Margin = New Thickness(0, 8, 0, 0)})
         Return Documento
+    End Function
+
+    Private Function Espessura(Margens As System.Drawing.Printing.Margins) As Thickness
+        Dim Fator = Pontos_Por_Polegada / 100
+        Return New Thickness(Margens.Left * Fator, Margens.Top * Fator, Margens.Right * Fator, Margens.Bottom * Fator)
     End Function
 
     Private Function Nova_Tabela(Modelo As Modelo_Relatorio, Com_Titulos As Boolean) As Table
