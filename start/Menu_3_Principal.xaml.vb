@@ -265,6 +265,8 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Acompanhamento de Estoque de Terceiros", "Relatorio_Acompanhamento_Estoque", Function() New Tela_Rel_Acompanhamento_Estoque)
         Entrada(SubMenu_Relatorios, "Pedidos de Compra", "Relatorio_Pedidos_Compra", Function() New Tela_Rel_Pedidos)
         Entrada(SubMenu_Relatorios, "Relatório Geral", "Relatorio_Geral", Function() New Tela_Rel_Geral)
+        Entrada(SubMenu_Relatorios, "Conferência de Cartões do Caixa", "Relatorio_Conferencia_Cartoes_Caixa", Function() New Tela_Rel_Conferencia_Cartoes_Caixa(S9_Ambiente.Enumerador.Relatorios.Tipo_Relacionamentos_Cheques_Caixa_Cartoes.Cartoes))
+        Entrada(SubMenu_Relatorios, "Clientes em Atraso", "Relatorio_Contas_Receber_Cliente_Atraso", Function() New ReceivableOverdueReportScreen)
         Menu_Principal.Movimento.Items.Add(SubMenu_Fiscal_SAT)
         Entrada(SubMenu_Fiscal_SAT, "Exportar XML do SAT", "SAT_Exportar_XML", Function() New Tela_SAT_Exportar_XML)
         Entrada(SubMenu_Fiscal_SAT, "Extrair Log", "SAT_Log", Function() New Tela_SAT_Log)
