@@ -484,7 +484,7 @@ Public Class Tela_Imprime_Preco
 
             ' Long error texts are cut. For example, an 800-character message shows its first 500
             ' characters followed by the note.
-            If Len(Msg_Erro) > 500 Then Msg_Erro = Left(Msg_Erro, 500) & vbNewLine & vbNewLine & "Muitos erros para exibir."
+            If Len(Msg_Erro) > 500 Then Msg_Erro = Strings.Left(Msg_Erro, 500) & vbNewLine & vbNewLine & "Muitos erros para exibir."
 
             Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", "Os seguintes erros ocorreram ao gerar o arquivo:" & vbNewLine & vbNewLine & Msg_Erro,,,,, Tamanhos_Dialogo_Modal.PEQUENO)
 

@@ -46,13 +46,24 @@ Public Class View_Funcionarios_Tab_Bloqueadas_Tabelas_Preco
         End Set
     End Property
 
-    Private _Remarcar_Preco As Decimal
-    Public Property Remarcar_Preco As Decimal
+    Private _Remarcar_Preco As Boolean
+    Public Property Remarcar_Preco As Boolean
         Get
             Return _Remarcar_Preco
         End Get
-        Set(value As Decimal)
+        Set(value As Boolean)
             SetProperty(_Remarcar_Preco, value)
+        End Set
+    End Property
+
+    ''' <summary>The kind of price of the table, as its register names it (Atacado, Varejo, Ambos).</summary>
+    Private _Tipo As String
+    Public Property Tipo As String
+        Get
+            Return _Tipo
+        End Get
+        Set(value As String)
+            SetProperty(_Tipo, value)
         End Set
     End Property
 
