@@ -267,6 +267,7 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Relatório Geral", "Relatorio_Geral", Function() New Tela_Rel_Geral)
         Entrada(SubMenu_Relatorios, "Conferência de Cartões do Caixa", "Relatorio_Conferencia_Cartoes_Caixa", Function() New Tela_Rel_Conferencia_Cartoes_Caixa(S9_Ambiente.Enumerador.Relatorios.Tipo_Relacionamentos_Cheques_Caixa_Cartoes.Cartoes))
         Entrada(SubMenu_Relatorios, "Clientes em Atraso", "Relatorio_Contas_Receber_Cliente_Atraso", Function() New ReceivableOverdueReportScreen)
+        Entrada(SubMenu_Relatorios, "Lista de Preços - Busca", "Imprimir_Precos", Function() New Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Configuracao_Imprimir_Precos, S9_Classe_Dados.Configuracao_Imprimir_Precos, S9_Classes.Classe_Imprime_Preco_Relatorio, Tela_Imprime_Preco)("Lista de Preços - Busca", {"Busca_Simples"}, "", "Estilo_Borda_Externa_Cadastro", "Nome", Nothing, Nothing, Nothing, False, False, Nothing, "", "Últimos Acessados", Nothing, True, Nothing, False, Ambiente.Versao_Shop.Todas))
         Menu_Principal.Movimento.Items.Add(SubMenu_Fiscal_SAT)
         Entrada(SubMenu_Fiscal_SAT, "Exportar XML do SAT", "SAT_Exportar_XML", Function() New Tela_SAT_Exportar_XML)
         Entrada(SubMenu_Fiscal_SAT, "Extrair Log", "SAT_Log", Function() New Tela_SAT_Log)
