@@ -45,4 +45,31 @@ Public Class Imprime_Preco_Relatorio_Testes
         Assert.True(Controlador.Verifica_Tamanho_Limite_Campos())
     End Sub
 
+    <Fact>
+    Public Sub Arquivos_Das_Balancas_Trazem_Os_Produtos_Vendidos_Por_Peso()
+        Dim Produtos = {New Prod_Serv With {.Ordem = 1, .Codigo = "123", .Nome = "Queijo Prato Fatiado Especial", .Vendido_Por_Peso = True},
+                        New Prod_Serv With {.Ordem = 2, .Codigo = "124", .Nome = "Arroz 5 kg"}}
+        Dim Precos = {New Prod_Serv_Precos With {.Ordem_Prod_Serv = 1, .Ordem_Tabela_Preco = 3, .Preco = 45.9D},
+                      New Prod_Serv_Precos With {.Ordem_Prod_Serv = 2, .Ordem_Tabela_Preco = 3, .Preco = 20D}}
+        Dim Erros As New List(Of String)
+
+        Assert.Equal({"000123PQueijo Prato Fatiado E0004590000"}, Classe_Imprime_Preco_Relatorio.Monta_Linhas_Balanca(Produtos, Precos, 3, False, False, Erros))
+        Assert.Equal({"010000123004590000Queijo Prato Fatiado Espe"}, Classe_Imprime_Preco_Relatorio.Monta_Linhas_Balanca(Produtos, Precos, 3, True, False, Erros))
+        Assert.Empty(Erros)
+    End Sub
+
+    <Fact>
+    Public Sub Balanca_Deixa_De_Fora_Codigo_Nao_Numerico_E_Preco_Que_Nao_Cabe()
+        Dim Produtos = {New Prod_Serv With {.Ordem = 1, .Codigo = "QJ10", .Nome = "Queijo", .Vendido_Por_Peso = True},
+                        New Prod_Serv With {.Ordem = 2, .Codigo = "1234567", .Nome = "Presunto", .Vendido_Por_Peso = True},
+                        New Prod_Serv With {.Ordem = 3, .Codigo = "7", .Nome = "Picanha", .Vendido_Por_Peso = True}}
+        Dim Precos = {New Prod_Serv_Precos With {.Ordem_Prod_Serv = 3, .Ordem_Tabela_Preco = 1, .Preco = 10000D}}
+        Dim Erros As New List(Of String)
+
+        Assert.Empty(Classe_Imprime_Preco_Relatorio.Monta_Linhas_Balanca(Produtos, Precos, 1, True, False, Erros))
+        Assert.Equal(3, Erros.Count)
+        ' R$ 10.000,00 passes the 6 digits of Toledo's price and fits the 7 of Filizola's.
+        Assert.Equal({"000007P" & "Picanha".PadRight(22) & "1000000000"}, Classe_Imprime_Preco_Relatorio.Monta_Linhas_Balanca(Produtos, Precos, 1, False, False, New List(Of String)))
+    End Sub
+
 End Class

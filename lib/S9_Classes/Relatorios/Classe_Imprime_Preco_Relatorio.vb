@@ -12,7 +12,8 @@ Imports S9_Utilitarios_Dados
 ''' their columns and the columns they print in order (Lista_Tela_Selecionados): fields of the product (Campos_Basicos,
 ''' Campos_Avancados) and the prices of up to five price tables (Lista_Tabelas). Gera_Query_Precos reads the products
 ''' of the filters (Detalhe_* and the options) with their prices in those tables and prints them through the report
-''' preview. The files for the checkout scales are not written: the code gives no layout for them.
+''' preview. Gera_Arquivo_Balanca_* write, for the products of the same filters sold by weight, the item file of the
+''' checkout scales (Filizola / Urano or Toledo) with their price in the one price table chosen.
 ''' </summary>
 Public Class Classe_Imprime_Preco_Relatorio
     Inherits S9Classe_Dados(Of Configuracao_Imprimir_Precos)
@@ -264,19 +265,9 @@ Public Class Classe_Imprime_Preco_Relatorio
     Public Function Gera_Query_Precos() As List(Of Retorno_View_Tabelas_Preco_Produtos_Relatorio_Cyvovia)
         If Lista_Tela_Selecionados.Count = 0 Then Throw New Campo_Obrigatorio_Branco("Campos", "Adicione ao menos uma coluna para imprimir.")
         Dim Tabelas = Lista_Tela_Selecionados.Where(Function(C) C.Ordem_Tabela_Precos > 0).Select(Function(C) C.Ordem_Tabela_Precos).ToList()
-        Dim Filial = Ambiente.Filial_Atual.Instancia
-        Dim Filtro As New Classe_Alteracao_Preco_Filtro With {
-            .Ordem_Classe = Chave_Filtro(Detalhe_Classe), .Ordem_Subclasse = Chave_Filtro(Detalhe_Subclasse), .Ordem_Grupo = Chave_Filtro(Detalhe_Grupo),
-            .Ordem_Familia = Chave_Filtro(Detalhe_Familia), .Ordem_Fabricante = Chave_Filtro(Detalhe_Fabricante), .Ordem_Pesquisa1 = Chave_Filtro(Detalhe_Pesquisa1),
-            .Ordem_Pesquisa2 = Chave_Filtro(Detalhe_Pesquisa2), .Ordem_Pesquisa3 = Chave_Filtro(Detalhe_Pesquisa3), .Ordem_Fornecedor = Chave_Filtro(Detalhe_Cliente),
-            .Nao_Mostrar_Inativos = Not Imprimir_Inativos, .Estoque = Imprimir_Somente_Com_Estoque, .Ordem_Filial = If(Filial Is Nothing, 0, Filial.Ordem)}
         Dim Linhas As List(Of Retorno_View_Tabelas_Preco_Produtos_Relatorio_Cyvovia)
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Caminho_ArqID)
-            Dim Produtos = Filtro.Aplicar(Contexto).Where(Function(P) Not P.Nao_Incluir_Tabela)
-            If Imprimir_Prod_A_Partir AndAlso Data_A_Partir.HasValue Then
-                Dim Desde = Data_A_Partir.Value.Date
-                Produtos = Produtos.Where(Function(P) P.Data_Cadastro.HasValue AndAlso P.Data_Cadastro.Value >= Desde)
-            End If
+            Dim Produtos = Produtos_Filtro(Contexto)
             Dim Ordens = Produtos.Select(Function(P) P.Ordem)
             Dim Precos = Contexto.Set(Of Prod_Serv_Precos)().AsNoTracking().Where(Function(T) Tabelas.Contains(T.Ordem_Tabela_Preco) AndAlso Ordens.Contains(T.Ordem_Prod_Serv)).ToList()
             Dim Nomes As New Dictionary(Of String, Dictionary(Of Integer, String)) From {
@@ -290,6 +281,25 @@ Public Class Classe_Imprime_Preco_Relatorio
         End Using
         If Application.Current IsNot Nothing Then Application.Current.Dispatcher.Invoke(Sub() Abrir_Relatorio(Linhas))
         Return Linhas
+    End Function
+
+    ''' <summary>
+    ''' The products of the filters: those marked not to go in price tables are left out, the inactive ones unless asked,
+    ''' and, when asked, those registered before Data_A_Partir.
+    ''' </summary>
+    Private Function Produtos_Filtro(Contexto As S9DbContext) As IQueryable(Of Prod_Serv)
+        Dim Filial = Ambiente.Filial_Atual.Instancia
+        Dim Filtro As New Classe_Alteracao_Preco_Filtro With {
+            .Ordem_Classe = Chave_Filtro(Detalhe_Classe), .Ordem_Subclasse = Chave_Filtro(Detalhe_Subclasse), .Ordem_Grupo = Chave_Filtro(Detalhe_Grupo),
+            .Ordem_Familia = Chave_Filtro(Detalhe_Familia), .Ordem_Fabricante = Chave_Filtro(Detalhe_Fabricante), .Ordem_Pesquisa1 = Chave_Filtro(Detalhe_Pesquisa1),
+            .Ordem_Pesquisa2 = Chave_Filtro(Detalhe_Pesquisa2), .Ordem_Pesquisa3 = Chave_Filtro(Detalhe_Pesquisa3), .Ordem_Fornecedor = Chave_Filtro(Detalhe_Cliente),
+            .Nao_Mostrar_Inativos = Not Imprimir_Inativos, .Estoque = Imprimir_Somente_Com_Estoque, .Ordem_Filial = If(Filial Is Nothing, 0, Filial.Ordem)}
+        Dim Produtos = Filtro.Aplicar(Contexto).Where(Function(P) Not P.Nao_Incluir_Tabela)
+        If Imprimir_Prod_A_Partir AndAlso Data_A_Partir.HasValue Then
+            Dim Desde = Data_A_Partir.Value.Date
+            Produtos = Produtos.Where(Function(P) P.Data_Cadastro.HasValue AndAlso P.Data_Cadastro.Value >= Desde)
+        End If
+        Return Produtos
     End Function
 
     ''' <summary>
@@ -344,18 +354,63 @@ Public Class Classe_Imprime_Preco_Relatorio
         Relatorio.Abrir(Linhas, Modelo())
     End Sub
 
-    ''' <summary>
-    ''' The file C:\SHOP9\CADTXT.TXT for the Filizola and Urano scales: its layout (the fields and positions of a line)
-    ''' is given nowhere in the code, so the file is not written and the screen shows why.
-    ''' </summary>
+    ''' <summary>The file C:\SHOP9\CADTXT.TXT for the Filizola and Urano scales (see Monta_Linhas_Balanca).</summary>
     Public Sub Gera_Arquivo_Balanca_Filizola_Urano()
-        Throw New NotSupportedException("O layout do arquivo das balanças Filizola e Urano (CADTXT.TXT) não está disponível: o arquivo não foi gerado.")
+        Gera_Arquivo_Balanca("CADTXT.TXT", False)
     End Sub
 
-    ''' <summary>The file C:\SHOP9\TXITENS.TXT for the Toledo scales: not written, as Gera_Arquivo_Balanca_Filizola_Urano.</summary>
+    ''' <summary>The file C:\SHOP9\TXITENS.TXT for the Toledo scales (see Monta_Linhas_Balanca).</summary>
     Public Sub Gera_Arquivo_Balanca_Toledo()
-        Throw New NotSupportedException("O layout do arquivo das balanças Toledo (TXITENS.TXT) não está disponível: o arquivo não foi gerado.")
+        Gera_Arquivo_Balanca("TXITENS.TXT", True)
     End Sub
+
+    ''' <summary>
+    ''' Writes the scale's item file in C:\SHOP9 (made when missing) for the products of the filters sold by weight, with
+    ''' their price in the one price table chosen; the products that could not go in it are then given as the error.
+    ''' </summary>
+    Private Sub Gera_Arquivo_Balanca(Arquivo As String, Toledo As Boolean)
+        Dim Tabelas = Lista_Tela_Selecionados.Where(Function(C) C.Ordem_Tabela_Precos > 0).Select(Function(C) C.Ordem_Tabela_Precos).ToList()
+        If Tabelas.Count <> 1 Then Throw New Campo_Obrigatorio_Branco("Tabela de Preço", "Somente uma tabela de preços deve ser adicionada para gerar o arquivo para balanças.")
+        Dim Tabela = Tabelas(0)
+        Dim Erros As New List(Of String)
+        Dim Linhas As List(Of String)
+        Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Caminho_ArqID)
+            Dim Produtos = Produtos_Filtro(Contexto).Where(Function(P) P.Vendido_Por_Peso)
+            Dim Ordens = Produtos.Select(Function(P) P.Ordem)
+            Dim Precos = Contexto.Set(Of Prod_Serv_Precos)().AsNoTracking().Where(Function(T) T.Ordem_Tabela_Preco = Tabela AndAlso Ordens.Contains(T.Ordem_Prod_Serv)).ToList()
+            Linhas = Monta_Linhas_Balanca(Produtos.ToList(), Precos, Tabela, Toledo, Nao_Imprimir_Prod_Preco_Zero, Erros)
+        End Using
+        IO.Directory.CreateDirectory("C:\SHOP9")
+        IO.File.WriteAllLines(IO.Path.Combine("C:\SHOP9", Arquivo), Linhas, Text.Encoding.GetEncoding(1252))
+        If Erros.Count > 0 Then Throw New Exception(String.Join(vbNewLine, Erros))
+    End Sub
+
+    ''' <summary>
+    ''' The lines of a scale's item file, one for each product sold by weight with its price in Tabela (Monta_Linhas):
+    ''' Filizola / Urano (CADTXT.TXT): code (6 digits), "P" (by weight), description (22), price in cents (7), validity
+    ''' in days (3, "000"); Toledo (TXITENS.TXT): department "01", type "0" (by weight), code (6), price in cents (6),
+    ''' validity (3, "000"), description (25). A product whose code is not a number of up to 6 digits, or whose price
+    ''' does not fit its field, is left out and named in Erros.
+    ''' </summary>
+    Public Shared Function Monta_Linhas_Balanca(Produtos As IEnumerable(Of Prod_Serv), Precos As IEnumerable(Of Prod_Serv_Precos), Tabela As Integer, Toledo As Boolean,
+                                                Nao_Imprimir_Preco_Zero As Boolean, Erros As List(Of String)) As List(Of String)
+        Dim Linhas As New List(Of String)
+        For Each P In Monta_Linhas(Produtos.Where(Function(X) X.Vendido_Por_Peso), Precos, {Tabela}, Nao_Imprimir_Preco_Zero)
+            Dim Codigo = If(P.Codigo, "").Trim()
+            Dim Centavos = CLng(Math.Round(P.Preco1 * 100D))
+            Dim Descricao = If(P.Nome, "").PadRight(25)
+            If Not Text.RegularExpressions.Regex.IsMatch(Codigo, "^[0-9]{1,6}$") Then
+                Erros.Add("Produto '" & Codigo & " - " & P.Nome & "' fora do arquivo: o código para a balança deve ser um número de até 6 dígitos.")
+            ElseIf Centavos < 0 OrElse Centavos > If(Toledo, 999999L, 9999999L) Then
+                Erros.Add("Produto '" & Codigo & " - " & P.Nome & "' fora do arquivo: o preço não cabe no arquivo da balança.")
+            ElseIf Toledo Then
+                Linhas.Add("010" & Codigo.PadLeft(6, "0"c) & Centavos.ToString("D6") & "000" & Descricao.Substring(0, 25))
+            Else
+                Linhas.Add(Codigo.PadLeft(6, "0"c) & "P" & Descricao.Substring(0, 22) & Centavos.ToString("D7") & "000")
+            End If
+        Next
+        Return Linhas
+    End Function
 #End Region
 
 End Class
