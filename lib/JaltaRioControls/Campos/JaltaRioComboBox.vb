@@ -106,6 +106,26 @@ Public Class JaltaRioComboBox
         CType(d, JaltaRioComboBox).ItemsSource = TryCast(e.NewValue, System.Collections.IEnumerable)
     End Sub
 
+    ''' <summary>
+    ''' The keys in Lista_Caption (separated by ";") offer their texts: the string the application's resources hold
+    ''' under the key, else the key with its underscores as spaces.
+    ''' </summary>
+    Private Shared Sub Lista_Caption_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim Chaves = If(CStr(e.NewValue), "").Split({";"c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(C) C.Trim())
+        CType(d, JaltaRioComboBox).ItemsSource = Chaves.Select(Function(C) If(TryCast(Application.Current?.TryFindResource(C), String), C.Replace("_", " "))).ToList()
+    End Sub
+
+    ''' <summary>With Troca_Index_Carregar the first entry is chosen when the list loads with none chosen.</summary>
+    Private Shared Sub Troca_Index_Carregar_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim Lista As JaltaRioComboBox = CType(d, JaltaRioComboBox)
+        RemoveHandler Lista.Loaded, AddressOf Lista.Escolher_Primeiro
+        If CBool(e.NewValue) Then AddHandler Lista.Loaded, AddressOf Lista.Escolher_Primeiro
+    End Sub
+
+    Private Sub Escolher_Primeiro(sender As Object, e As RoutedEventArgs)
+        If SelectedIndex < 0 AndAlso Items.Count > 0 Then SelectedIndex = 0
+    End Sub
+
     Private Shared Sub Valor_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
         Dim Lista As JaltaRioComboBox = CType(d, JaltaRioComboBox)
         If Not Equals(Lista.SelectedValue, e.NewValue) Then Lista.SelectedValue = e.NewValue
@@ -1997,7 +2017,7 @@ Public Class JaltaRioComboBox
         End Set
     End Property
 
-    Public Shared ReadOnly Lista_CaptionProperty As DependencyProperty = DependencyProperty.Register("Lista_Caption", GetType(String), GetType(JaltaRioComboBox))
+    Public Shared ReadOnly Lista_CaptionProperty As DependencyProperty = DependencyProperty.Register("Lista_Caption", GetType(String), GetType(JaltaRioComboBox), New PropertyMetadata(Nothing, AddressOf Lista_Caption_Mudou))
     Public Property Lista_Caption As String
         Get
             Return CType(GetValue(Lista_CaptionProperty), String)
@@ -2007,7 +2027,7 @@ Public Class JaltaRioComboBox
         End Set
     End Property
 
-    Public Shared ReadOnly Troca_Index_CarregarProperty As DependencyProperty = DependencyProperty.Register("Troca_Index_Carregar", GetType(Boolean), GetType(JaltaRioComboBox))
+    Public Shared ReadOnly Troca_Index_CarregarProperty As DependencyProperty = DependencyProperty.Register("Troca_Index_Carregar", GetType(Boolean), GetType(JaltaRioComboBox), New PropertyMetadata(False, AddressOf Troca_Index_Carregar_Mudou))
     Public Property Troca_Index_Carregar As Boolean
         Get
             Return CType(GetValue(Troca_Index_CarregarProperty), Boolean)
