@@ -106,6 +106,7 @@ Public Class Classe_Layout_Impressao_Filtro
         If Tipo_Recibo Then Tipos.AddRange({Enum_Tipos_Layout.Recibo, Enum_Tipos_Layout.Recibo_PIMACO})
         If Tipo_Carne Then Tipos.Add(Enum_Tipos_Layout.Carne_PIMACO)
         If Tipo_Etiqueta_Produtos Then Tipos.AddRange({Enum_Tipos_Layout.Etiquetas, Enum_Tipos_Layout.Etiqueta_Pre_Cadastrada})
+        If Tipo_Etiqueta_Mala_Direta Then Tipos.Add(Enum_Tipos_Layout.Transportadora_Em_Massa)
         Return Tipos.Distinct().Select(Function(T) CStr(Ex_Enumeradores.Ler_Codigo(T))).ToList()
     End Function
 
