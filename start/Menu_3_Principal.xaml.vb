@@ -293,6 +293,7 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Fiscal_SAT, "Bloquear SAT", "SAT_Bloquear", Function() New Tela_SAT_Bloquear)
         Entrada(SubMenu_Fiscal_SAT, "Desbloquear SAT", "SAT_Desbloquear", Function() New Tela_SAT_Desbloquear)
         Entrada(Menu_Principal.Escritorio, "Mala Direta - Impressão de Etiquetas", "Mala_Direta_Etiquetas", Function() New Tela_MalaDireta_Impressao_Etiquetas)
+        Entrada(Menu_Principal.Escritorio, "Mala Direta - Etiquetas por Layout", "Mala_Direta_Etiquetas_Layout", Function() New Tela_Rel_Imprimir_Etiqueta)
         Menu_Principal.Escritorio.Items.Add(SubMenu_Escritorio_Bridge)
         Entrada(SubMenu_Escritorio_Bridge, "Exportar Movimentação", "Bridge_Exportar_Movimentacao", Function() New Tela_Bridge_Exportar_Movimentacao)
         Entrada(SubMenu_Escritorio_Bridge, "Importar Cadastros", "Bridge_Importar_Cadastro", Function() New Tela_Bridge_Importar_Cadastro)
