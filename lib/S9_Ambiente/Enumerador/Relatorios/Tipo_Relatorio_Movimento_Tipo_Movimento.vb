@@ -4,6 +4,7 @@ Namespace Enumerador.Relatorios
         Entrada
         Entrada_Normal
         Rel_Entradas
+        Saida
     End Enum
 
 End Namespace
