@@ -271,6 +271,8 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "OS - Concluído x Não Concluído", "Relatorio_OS_Concluido_N_Concluido", Function() New Tela_Rel_OS_Concluido_N_Concluido)
         Entrada(SubMenu_Relatorios, "Serviços Executados", "Relatorio_Servicos_Executados", Function() New Tela_Rel_Servicos_Executados)
         Entrada(SubMenu_Relatorios, "Limite de Crédito", "Relatorio_Limite_Credito", Function() New Tela_Rel_Limite_Credito)
+        Entrada(SubMenu_Relatorios, "Consignações - Saídas", "Relatorio_Consignacao_Saida", Function() New Tela_Rel_Consignacao(S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorio_Movimento_Tipo_Movimento.Saida))
+        Entrada(SubMenu_Relatorios, "Consignações - Entradas", "Relatorio_Consignacao_Entrada", Function() New Tela_Rel_Consignacao(S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorio_Movimento_Tipo_Movimento.Entrada_Normal))
         Menu_Principal.Movimento.Items.Add(SubMenu_Fiscal_SAT)
         Entrada(SubMenu_Fiscal_SAT, "Exportar XML do SAT", "SAT_Exportar_XML", Function() New Tela_SAT_Exportar_XML)
         Entrada(SubMenu_Fiscal_SAT, "Extrair Log", "SAT_Log", Function() New Tela_SAT_Log)
