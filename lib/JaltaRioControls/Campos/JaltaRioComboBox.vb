@@ -106,6 +106,25 @@ Public Class JaltaRioComboBox
         CType(d, JaltaRioComboBox).ItemsSource = TryCast(e.NewValue, System.Collections.IEnumerable)
     End Sub
 
+    ''' <summary>
+    ''' The entries written in Opcoes ("Chave=Texto&amp;Chave=Texto"): one item each, showing the text, its Tag (the
+    ''' SelectedValue) the key; the entry of Opcao_Padrao chosen while none is.
+    ''' </summary>
+    Private Shared Sub Opcoes_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim Lista As JaltaRioComboBox = CType(d, JaltaRioComboBox)
+        If e.Property Is OpcoesProperty Then
+            Lista.Items.Clear()
+            For Each Opcao As String In If(Lista.Opcoes, "").Split({"&"c}, StringSplitOptions.RemoveEmptyEntries)
+                Dim Partes As String() = Opcao.Split({"="c}, 2)
+                Lista.Items.Add(New ComboBoxItem With {.Tag = Partes(0), .Content = Partes(Partes.Length - 1)})
+            Next
+            If String.IsNullOrEmpty(Lista.SelectedValuePath) Then Lista.SelectedValuePath = "Tag"
+        End If
+        If Lista.SelectedItem Is Nothing AndAlso Not String.IsNullOrEmpty(Lista.Opcao_Padrao) Then
+            Lista.SelectedItem = Lista.Items.OfType(Of ComboBoxItem)().FirstOrDefault(Function(I) Equals(I.Tag, Lista.Opcao_Padrao))
+        End If
+    End Sub
+
     Private Shared Sub Valor_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
         Dim Lista As JaltaRioComboBox = CType(d, JaltaRioComboBox)
         If Not Equals(Lista.SelectedValue, e.NewValue) Then Lista.SelectedValue = e.NewValue
@@ -727,7 +746,7 @@ Public Class JaltaRioComboBox
         End Set
     End Property
 
-    Public Shared ReadOnly Opcao_PadraoProperty As DependencyProperty = DependencyProperty.Register("Opcao_Padrao", GetType(String), GetType(JaltaRioComboBox))
+    Public Shared ReadOnly Opcao_PadraoProperty As DependencyProperty = DependencyProperty.Register("Opcao_Padrao", GetType(String), GetType(JaltaRioComboBox), New PropertyMetadata(Nothing, AddressOf Opcoes_Mudou))
     Public Property Opcao_Padrao As String
         Get
             Return CType(GetValue(Opcao_PadraoProperty), String)
@@ -737,7 +756,7 @@ Public Class JaltaRioComboBox
         End Set
     End Property
 
-    Public Shared ReadOnly OpcoesProperty As DependencyProperty = DependencyProperty.Register("Opcoes", GetType(String), GetType(JaltaRioComboBox))
+    Public Shared ReadOnly OpcoesProperty As DependencyProperty = DependencyProperty.Register("Opcoes", GetType(String), GetType(JaltaRioComboBox), New PropertyMetadata(Nothing, AddressOf Opcoes_Mudou))
     Public Property Opcoes As String
         Get
             Return CType(GetValue(OpcoesProperty), String)

@@ -2024,7 +2024,7 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly Detalhes_Sub_TabelaProperty As DependencyProperty = DependencyProperty.Register("Detalhes_Sub_Tabela", GetType(Object), GetType(JaltaRioTextBox))
+    Public Shared ReadOnly Detalhes_Sub_TabelaProperty As DependencyProperty = DependencyProperty.Register("Detalhes_Sub_Tabela", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, AddressOf Detalhes_Sub_Tabela_Mudou))
     Public Property Detalhes_Sub_Tabela As Object
         Get
             Return CType(GetValue(Detalhes_Sub_TabelaProperty), Object)
@@ -2033,6 +2033,14 @@ Public Class JaltaRioTextBox
             SetValue(Detalhes_Sub_TabelaProperty, value)
         End Set
     End Property
+
+    ''' <summary>The field shows and edits the member of the detail given (Detalhes_Sub_Tabela) that Detalhes_Ordem_Servico names (Valor_Chave when none).</summary>
+    Private Shared Sub Detalhes_Sub_Tabela_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim Campo As JaltaRioTextBox = CType(d, JaltaRioTextBox)
+        If e.NewValue Is Nothing Then Return
+        Dim Membro As String = If(String.IsNullOrEmpty(Campo.Detalhes_Ordem_Servico), "Valor_Chave", Campo.Detalhes_Ordem_Servico)
+        Campo.SetBinding(TextProperty, New Binding(Membro) With {.Source = e.NewValue, .Mode = BindingMode.TwoWay, .UpdateSourceTrigger = UpdateSourceTrigger.LostFocus})
+    End Sub
 
     Public Shared ReadOnly Estilo_Tamanho_Campo_BuscaProperty As DependencyProperty = DependencyProperty.Register("Estilo_Tamanho_Campo_Busca", GetType(String), GetType(JaltaRioTextBox))
     Public Property Estilo_Tamanho_Campo_Busca As String
