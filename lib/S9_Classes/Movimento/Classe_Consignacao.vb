@@ -201,9 +201,8 @@ Public Class Classe_Consignacao
         Dim Consignado = Codigos.Consignado, Efetivado = Codigos.Efetivado, Devolvido = Codigos.Devolvido
         Dim Produto = If(Prod_Serv_Busca Is Nothing, 0, Prod_Serv_Busca.Ordem)
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
-            Dim Movimentos = Contexto.Set(Of Movimento)().Where(Function(M) M.Ordem_Cli_For = Cliente AndAlso
-                                                                     (M.Tipo_Operacao = Consignado OrElse M.Tipo_Operacao = Efetivado OrElse M.Tipo_Operacao = Devolvido)).
-                                                           Select(Function(M) New With {M.Ordem, M.Tipo_Operacao}).ToList().ToDictionary(Function(M) M.Ordem, Function(M) M.Tipo_Operacao)
+            Dim Movimentos = Movimentos_Consignacao(Contexto, Cliente).Where(Function(M) M.Tipo = Consignado OrElse M.Tipo = Efetivado OrElse M.Tipo = Devolvido).
+                                                           Distinct().ToList().ToDictionary(Function(M) M.Ordem, Function(M) M.Tipo)
             Dim Ordens = Movimentos.Keys.ToList()
             Dim Itens = Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking().
                 Where(Function(I) Ordens.Contains(I.Ordem_Movimento) AndAlso Not I.Linha_Excluida AndAlso (Produto = 0 OrElse I.Ordem_Prod_Serv = Produto)).ToList()
@@ -227,12 +226,29 @@ Public Class Classe_Consignacao
         Atualiza_Calculados()
     End Sub
 
+    ''' <summary>
+    ''' The customer's movements with the kind of their operation (Operacoes.Tipo, through the movement's search row):
+    ''' the movement's own Tipo_Operacao holds only exit or entry.
+    ''' </summary>
+    Private Shared Function Movimentos_Consignacao(Contexto As S9DbContext, Cliente As Integer) As IQueryable(Of Movimento_Tipo_Consignacao)
+        Return From M In Contexto.Set(Of Movimento)()
+               Join V In Contexto.Set(Of View_Movimento_Pesquisa)() On V.Ordem_Movimento Equals M.Ordem
+               Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
+               Where M.Ordem_Cli_For = Cliente
+               Select New Movimento_Tipo_Consignacao With {.Ordem = M.Ordem, .Tipo = O.Tipo}
+    End Function
+
+    Private Class Movimento_Tipo_Consignacao
+        Public Property Ordem As Integer
+        Public Property Tipo As String
+    End Class
+
     ''' <summary>The serial numbers of the product consigned to the customer chosen (their key and number).</summary>
     Public Function Series_Consignadas(Ordem_Prod_Serv As Integer) As List(Of KeyValuePair(Of Integer, String))
         Dim Cliente = Classe_Consignacao_Configuracoes.Ordem(Detalhe_Cli_For_Busca)
         Dim Consignado = Codigos_Operacao().Consignado
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
-            Dim Movimentos = Contexto.Set(Of Movimento)().Where(Function(M) M.Ordem_Cli_For = Cliente AndAlso M.Tipo_Operacao = Consignado).Select(Function(M) M.Ordem)
+            Dim Movimentos = Movimentos_Consignacao(Contexto, Cliente).Where(Function(M) M.Tipo = Consignado).Select(Function(M) M.Ordem)
             Return Contexto.Set(Of View_Movimento_Prod_Serv_Serie)().AsNoTracking().
                 Where(Function(S) S.Ordem_Prod_Serv = Ordem_Prod_Serv AndAlso Movimentos.Contains(S.Ordem_Movimento)).
                 Select(Function(S) New With {S.Ordem_Prod_Serv_Serie, S.Serie}).Distinct().ToList().
