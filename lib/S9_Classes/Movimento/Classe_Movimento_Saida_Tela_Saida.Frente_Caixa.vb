@@ -24,7 +24,7 @@ Partial Public Class Classe_Movimento_Saida_Tela_Saida
     ''' <summary>The pre-sale steps of the save when the sale's operation is a pre-sale; Nothing otherwise.</summary>
     Public ReadOnly Property Controlador_Pre_Venda As Classe_Movimento_Pre_Venda
         Get
-            If Linha Is Nothing OrElse Not String.Equals(Linha.Tipo_Operacao, CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Saida.Pre_Venda))) Then Return Nothing
+            If Linha Is Nothing OrElse Controlador_Operacoes.Linha Is Nothing OrElse Not String.Equals(Controlador_Operacoes.Linha.Tipo, CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Saida.Pre_Venda))) Then Return Nothing
             If _Controlador_Pre_Venda Is Nothing Then _Controlador_Pre_Venda = New Classe_Movimento_Pre_Venda(Me)
             Return _Controlador_Pre_Venda
         End Get
