@@ -28,7 +28,7 @@ Public Class UC_Tela_Rel_Movimventacao_Por_Operacao_Geral
     Private Sub Busca_Produto_Clicou_Lupa(ByVal sender As Object, ByVal e As Clicou_LupaEventArgs) Handles Busca_Produto.Clicou_Lupa
 
         Dim Tela_Busca_Produto_Servico = New Tela_Busca_Simples(Of S9DbContext, Prod_Serv, Prod_Serv_Busca, Classe_ProdServ, Tela_ProdServ)("Produtos - Busca",
-                        New String() {"Busca_Simples_ProdServ"}, "Estilo_Expander_Busca_Movimento", "Estilo_Borda_Externa_Movimento", "Nome", New Tela_ProdServ_Busca_Filtro, , False, False, New UC_ProdServ_Filtro_Texto_Adicional, , "Últimos Acessados", , , , , versao_programa, New Classe_ProdServ(True), , , vbNullString)
+                        New String() {"Busca_Simples_ProdServ"}, "Estilo_Expander_Busca_Movimento", "Estilo_Borda_Externa_Movimento", "Nome", New Tela_ProdServ_Busca_Filtro, , , False, False, New UC_ProdServ_Filtro_Texto_Adicional, , "Últimos Acessados", , , , , Sistema.Instancia.Versao_ACP_Rodando, New Classe_ProdServ(True), , , vbNullString)
 
         ' A new filter object replaces the existing one before it is cleared, so no earlier
         ' settings carry into this search.

@@ -68,7 +68,7 @@ Public Class Classe_Produtos_Sem_Movimentacao_Relatorio
 #Region "Operações"
 
     ''' <summary>The kinds of operation (Operacoes.Tipo) each operation box stands for; Outros: the kinds none stands for.</summary>
-    Private Shared ReadOnly Tipos_Operacoes As New Dictionary(Of String, String()) From {
+    Friend Shared ReadOnly Tipos_Operacoes As New Dictionary(Of String, String()) From {
         {"Operacoes_Saida_Venda", Codigos(Enumerador.Operacao_Saida.Venda)},
         {"Operacoes_Saida_Pre_Venda", Codigos(Enumerador.Operacao_Saida.Pre_Venda)},
         {"Operacoes_Saida_Consignacao", Codigos(Enumerador.Operacao_Saida.Consignado)},
@@ -115,7 +115,7 @@ Public Class Classe_Produtos_Sem_Movimentacao_Relatorio
         Return Tipos_Operacoes.Where(Function(T) T.Key.StartsWith("Operacoes_" & Direcao & "_") AndAlso _Operacoes.Contains(T.Key)).SelectMany(Function(T) T.Value).ToList()
     End Function
 
-    Private Shared Function Tipos_Listados(Direcao As String) As List(Of String)
+    Friend Shared Function Tipos_Listados(Direcao As String) As List(Of String)
         Return Tipos_Operacoes.Where(Function(T) T.Key.StartsWith("Operacoes_" & Direcao & "_")).SelectMany(Function(T) T.Value).ToList()
     End Function
 
