@@ -275,6 +275,7 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Consignações - Entradas", "Relatorio_Consignacao_Entrada", Function() New Tela_Rel_Consignacao(S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorio_Movimento_Tipo_Movimento.Entrada_Normal))
         Entrada(SubMenu_Relatorios, "Entradas por CFOP", "Relatorio_Entradas_CFOP", Function() New Tela_Rel_Vendas_Entradas_CFOP(S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorio_Movimento_Tipo_Movimento.Entrada))
         Entrada(SubMenu_Relatorios, "Vendas por CFOP", "Relatorio_Vendas_CFOP", Function() New Tela_Rel_Vendas_Entradas_CFOP(S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorio_Movimento_Tipo_Movimento.Saida))
+        Entrada(SubMenu_Relatorios, "Movimentação por Operação", "Relatorio_Movimentacao_Por_Operacao", Function() New Tela_Rel_Movimentacao_Por_Operacao)
         Menu_Principal.Movimento.Items.Add(SubMenu_Fiscal_SAT)
         Entrada(SubMenu_Fiscal_SAT, "Exportar XML do SAT", "SAT_Exportar_XML", Function() New Tela_SAT_Exportar_XML)
         Entrada(SubMenu_Fiscal_SAT, "Extrair Log", "SAT_Log", Function() New Tela_SAT_Log)
