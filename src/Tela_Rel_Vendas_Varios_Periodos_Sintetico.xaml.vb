@@ -291,7 +291,7 @@ Public Class Tela_Rel_Vendas_Varios_Periodos_Sintetico
       Exibir_Tela(UC_Adicionar_Datas_Multi_Periodo, Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
 
       AddHandler UC_Adicionar_Datas_Multi_Periodo.Fechou_Sem_Adicionar,
-        Sub(Datas_Permitidas As List(Of Classe_Vendas_Por_Periodo_Relatorio_Datas))
+        Sub()
 
         End Sub
 
@@ -330,7 +330,7 @@ Public Class Tela_Rel_Vendas_Varios_Periodos_Sintetico
     Datas_Remover.AddRange(From A As Classe_Vendas_Por_Periodo_Relatorio_Datas In Lista_Datas.SelectedItems Select A)
 
     ' Remove as datas selecionadas
-    For Each Data In Datas_Remover
+    For Each Data As Classe_Vendas_Por_Periodo_Relatorio_Datas In Datas_Remover
       Controlador.Remove_Data(Data)
     Next
   End Sub
