@@ -9,10 +9,10 @@ Public Interface IClasse_Fluxo_Caixa_Relatorio
     ''' <summary>The kind of report chosen.</summary>
     ReadOnly Property Tipo As [Enum]
 
-    ''' <summary>Reads the balances; Pesquisa_Concluida follows, with the error if any.</summary>
+    ''' <summary>Reads the initial balance from the bank balances (a failure is thrown).</summary>
     Sub Pesquisa_Saldo()
 
-    ''' <summary>Builds and shows the report of the chosen kind.</summary>
+    ''' <summary>Builds and shows the report of the chosen kind; Pesquisa_Concluida follows the reading.</summary>
     Function Imprimir() As Task
 
     Event Pesquisa_Concluida(ex As Exception)
