@@ -33,6 +33,8 @@ Public Class Modelo_Relatorio
     ''' fields, the group shown as "A - B".
     ''' </summary>
     Public Property Campo_Grupo As String
+    ''' <summary>The field of the row holding the colour its line is printed on ("#AARRGGBB"; none: no colour).</summary>
+    Public Property Campo_Cor As String
     ''' <summary>Caption printed before the value of each group.</summary>
     Public Property Titulo_Grupo As String = ""
     ''' <summary>Each group starts on a new page.</summary>

@@ -154,7 +154,10 @@ Public Module Relatorio
             Dim Tabela = Nova_Tabela(Modelo, Primeiro OrElse Agrupado)
             Dim Corpo = Tabela.RowGroups(0)
             For Each Linha In Grupo.Linhas
-                Corpo.Rows.Add(Nova_Linha(Modelo, Function(C) Modelo_Relatorio.Formatar(Modelo_Relatorio.Valor(Linha, C.Campo), C.Formato), False))
+                Dim Linha_Tabela = Nova_Linha(Modelo, Function(C) Modelo_Relatorio.Formatar(Modelo_Relatorio.Valor(Linha, C.Campo), C.Formato), False)
+                Dim Cor = If(String.IsNullOrEmpty(Modelo.Campo_Cor), Nothing, TryCast(Modelo_Relatorio.Valor(Linha, Modelo.Campo_Cor), String))
+                If Not String.IsNullOrEmpty(Cor) Then Linha_Tabela.Background = DirectCast(New Media.BrushConverter().ConvertFromString(Cor), Media.Brush)
+                Corpo.Rows.Add(Linha_Tabela)
             Next
             If Agrupado AndAlso Grupo.Totais.Count > 0 Then Corpo.Rows.Add(Linha_Total(Modelo, Grupo.Totais, "Total"))
             Secao.Blocks.Add(Tabela)
