@@ -51,7 +51,7 @@ Public Class Tela_Rel_Estoque_Vendas_Grade
 #Region " Impressão "
 
     Private Sub btnImprimir_Click(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles btnImprimir.Click
-        Imprimir()
+        Imprimir(sender, e)
     End Sub
 
     ''' <summary>

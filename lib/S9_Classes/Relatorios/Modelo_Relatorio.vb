@@ -74,11 +74,16 @@ Public Class Modelo_Relatorio
                 Select DirectCast(Propriedade.GetValue(Me), Campo_Relatorio)).Where(Function(C) C IsNot Nothing).ToList()
     End Function
 
-    ''' <summary>The value of a field of a row ("A.B" reads B of the row's A); Nothing when a part is missing.</summary>
+    ''' <summary>The value of a field of a row ("A.B" reads B of the row's A; of a DataRow, its column); Nothing when a part is missing.</summary>
     Public Shared Function Valor(Linha As Object, Campo As String) As Object
         Dim Atual = Linha
         For Each Parte In Campo.Split("."c)
             If Atual Is Nothing Then Return Nothing
+            If TypeOf Atual Is System.Data.DataRow Then
+                Dim Linha_Dados = DirectCast(Atual, System.Data.DataRow)
+                Atual = If(Linha_Dados.Table.Columns.Contains(Parte), Linha_Dados(Parte), Nothing)
+                Continue For
+            End If
             Dim Propriedade = Atual.GetType().GetProperty(Parte)
             If Propriedade Is Nothing Then Return Nothing
             Atual = Propriedade.GetValue(Atual)
