@@ -293,9 +293,9 @@ Partial Public Class Tela_Rel_Comissoes_Por_Venda
                                                                                                                               ' opened here, so Modulo_Animacoes.Exibir on the
                                                                                                                               ' next line can bring it in without a flash. When
                                                                                                                               ' the search ends, focus goes to Text_Comissionado.
-                                                                                                                              _Pesquisa_Cli_For.Abrir_Selecao(Tela_Raiz, Tela_Em_Si, Data_Inicio, Margin:=New Thickness(30, 50, 30, 50), Entidade_Foco:=Text_Comissionado, Destacar_Elemento_Pesquisa:=False, Habilitar_Seta_Baixo:=True, Fechar_Filtro:=True, Selecionar_Primeiro_Item_Lista:=True)
+                                                                                                                              _Pesquisa_Cli_For.Abrir_Selecao(Tela_Raiz, Tela_Em_Si, Data_Inicio, Padding_Raiz:=New Thickness(30, 50, 30, 50), Retorno_Foco_Cancelamento:=Text_Comissionado, Permite_Selecao_Multipla:=False, Mostrar_Chanfro:=True, Focar_Buscar:=True, Permite_Arrastar:=True)
 
-                                                                                                                              Extensoes_Opacidade.Exibir(_Pesquisa_Cli_For, Tempo)
+                                                                                                                              JaltaRio_Funcoes.Extensoes_Opacidade.Exibir(_Pesquisa_Cli_For, Tempo)
 
                                                                                                                               'Liberar a Largura Máxima do Formulário Busca quando este atingir a Largura Mínima definida
                                                                                                                               Me.Width = Me._Pesquisa_Cli_For.MinWidth
@@ -394,9 +394,9 @@ Partial Public Class Tela_Rel_Comissoes_Por_Venda
 
                                                                                                                                   ' The side margins are 10 here, against 30 for the
                                                                                                                                   ' Cli_For search. Focus returns to Text_Vendedor.
-                                                                                                                                  _Pesquisa_Funcionarios.Abrir_Selecao(Tela_Raiz, Tela_Em_Si, Data_Inicio, Margin:=New Thickness(10, 50, 10, 50), Entidade_Foco:=Text_Vendedor, Destacar_Elemento_Pesquisa:=False, Habilitar_Seta_Baixo:=True, Fechar_Filtro:=True, Selecionar_Primeiro_Item_Lista:=True)
+                                                                                                                                  _Pesquisa_Funcionarios.Abrir_Selecao(Tela_Raiz, Tela_Em_Si, Data_Inicio, Padding_Raiz:=New Thickness(10, 50, 10, 50), Retorno_Foco_Cancelamento:=Text_Vendedor, Permite_Selecao_Multipla:=False, Mostrar_Chanfro:=True, Focar_Buscar:=True, Permite_Arrastar:=True)
 
-                                                                                                                                  Extensoes_Opacidade.Exibir(_Pesquisa_Funcionarios, Tempo)
+                                                                                                                                  JaltaRio_Funcoes.Extensoes_Opacidade.Exibir(_Pesquisa_Funcionarios, Tempo)
 
                                                                                                                                   'Liberar a Largura Máxima do Formulário Busca quando este atingir a Largura Mínima definida
                                                                                                                                   Me.Width = Me._Pesquisa_Funcionarios.MinWidth
@@ -512,7 +512,7 @@ Partial Public Class Tela_Rel_Comissoes_Por_Venda
 
         ' This is set before Abrir_Relatorio so that focus comes back to Imprimir when the
         ' report is closed.
-        Retorno_Foco = BtnImprimir
+        Relatorio.Retorno_Foco = BtnImprimir
 
         Controlador.Abrir_Relatorio()
 

@@ -251,4 +251,59 @@ Public Class Funcionarios
         End Set
     End Property
 
+    Private _Comissao_Vendas_Padrao_Vista As Decimal
+    ''' <summary>Commission 1 (as first seller) on the net products of a sale paid at once, in percent (the register's Comissão tab).</summary>
+    Public Property Comissao_Vendas_Padrao_Vista As Decimal
+        Get
+            Return _Comissao_Vendas_Padrao_Vista
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Comissao_Vendas_Padrao_Vista, value)
+        End Set
+    End Property
+
+    Private _Comissao_Vendas_Padrao_Prazo As Decimal
+    ''' <summary>Commission 1 on the net products of a sale paid in instalments, in percent.</summary>
+    Public Property Comissao_Vendas_Padrao_Prazo As Decimal
+        Get
+            Return _Comissao_Vendas_Padrao_Prazo
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Comissao_Vendas_Padrao_Prazo, value)
+        End Set
+    End Property
+
+    Private _Comissao_Servicos_Padrao_Vista As Decimal
+    ''' <summary>Commission 1 on the services of a sale, in percent.</summary>
+    Public Property Comissao_Servicos_Padrao_Vista As Decimal
+        Get
+            Return _Comissao_Servicos_Padrao_Vista
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Comissao_Servicos_Padrao_Vista, value)
+        End Set
+    End Property
+
+    Private _Comissao_Vendas_2_Vista As Decimal
+    ''' <summary>Commission 2 (as second seller) on the net products of a sale paid at once, in percent.</summary>
+    Public Property Comissao_Vendas_2_Vista As Decimal
+        Get
+            Return _Comissao_Vendas_2_Vista
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Comissao_Vendas_2_Vista, value)
+        End Set
+    End Property
+
+    Private _Comissao_Servicos_2_Vista As Decimal
+    ''' <summary>Commission 2 on the services of a sale, in percent.</summary>
+    Public Property Comissao_Servicos_2_Vista As Decimal
+        Get
+            Return _Comissao_Servicos_2_Vista
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Comissao_Servicos_2_Vista, value)
+        End Set
+    End Property
+
 End Class

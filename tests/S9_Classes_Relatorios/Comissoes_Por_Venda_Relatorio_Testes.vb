@@ -1,0 +1,34 @@
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports Xunit
+
+Public Class Comissoes_Por_Venda_Relatorio_Testes
+
+    Private Shared ReadOnly Ana As New Funcionarios With {.Ordem = 1, .Nome = "ANA", .Comissao_Vendas_Padrao_Vista = 5D, .Comissao_Vendas_Padrao_Prazo = 3D,
+                                                         .Comissao_Servicos_Padrao_Vista = 10D, .Comissao_Vendas_2_Vista = 2D, .Comissao_Servicos_2_Vista = 4D}
+    Private Shared ReadOnly Bia As New Funcionarios With {.Ordem = 2, .Nome = "BIA", .Comissao_Vendas_Padrao_Vista = 6D, .Comissao_Vendas_2_Vista = 1D, .Comissao_Servicos_2_Vista = 2D}
+
+    Private Shared Function Vendas() As Tuple(Of Movimento, Boolean)()
+        Return {Tuple.Create(New Movimento With {.Sequencia = 10, .Ordem_Vendedor1 = 1, .Ordem_Vendedor2 = 2, .Preco_Total_Prod = 200D, .Preco_Total_Serv = 50D}, False),
+                Tuple.Create(New Movimento With {.Sequencia = 11, .Ordem_Vendedor1 = 2, .Ordem_Vendedor2 = 1, .Preco_Total_Prod = 100D, .Preco_Total_Serv = 20D}, True)}
+    End Function
+
+    <Fact>
+    Public Sub Comissao_De_Cada_Vendedor_Pelas_Taxas_Do_Cadastro()
+        Dim Vendedores = {Ana, Bia}.ToDictionary(Function(F) F.Ordem)
+        Dim Linhas = Classe_Comissoes_Por_Venda_Relatorio.Calcular(Vendas(), Vendedores, New Dictionary(Of Integer, Cli_For), 0, Classe_Comissoes_Por_Venda_Relatorio.Ambas)
+        ' ANA: 1st seller at once 200*5% + 50*10%; 2nd seller in instalments: no products, 20*4%. BIA: 2nd at once 200*1% + 50*2%; 1st in instalments 100*0% + 20*0%.
+        Assert.Equal({"ANA", "ANA", "BIA", "BIA"}, Linhas.Select(Function(L) L.Vendedor))
+        Assert.Equal({10, 11, 10, 11}, Linhas.Select(Function(L) L.Sequencia))
+        Assert.Equal({15D, 0.8D, 3D, 0D}, Linhas.Select(Function(L) L.Comissao))
+    End Sub
+
+    <Fact>
+    Public Sub Somente_As_Vendas_Do_Tipo_E_Do_Vendedor_Escolhidos()
+        Dim Vendedores = {Ana, Bia}.ToDictionary(Function(F) F.Ordem)
+        Dim Linhas = Classe_Comissoes_Por_Venda_Relatorio.Calcular(Vendas(), Vendedores, New Dictionary(Of Integer, Cli_For), 2, Classe_Comissoes_Por_Venda_Relatorio.A_Prazo)
+        Assert.Equal({11}, Linhas.Select(Function(L) L.Sequencia))
+        Assert.Equal("A Prazo", Linhas.Single().Forma)
+    End Sub
+
+End Class
