@@ -1,13 +1,13 @@
 Imports System.ComponentModel
 
-''' <summary>Texto das telas; avisa TextChanged quando o texto muda (por ligação ou código).</summary>
+''' <summary>Texto das telas; avisa TextChanged, com o texto novo, quando o texto muda (por ligação ou código).</summary>
 Public Class JaltaRioTextBlock
     Inherits TextBlock
 
-    Public Event TextChanged(sender As Object, e As EventArgs)
+    Public Event TextChanged(sender As Object, newValue As String)
 
     Public Sub New()
-        DependencyPropertyDescriptor.FromProperty(TextProperty, GetType(TextBlock)).AddValueChanged(Me, Sub(s, e) RaiseEvent TextChanged(Me, e))
+        DependencyPropertyDescriptor.FromProperty(TextProperty, GetType(TextBlock)).AddValueChanged(Me, Sub(s, e) RaiseEvent TextChanged(Me, Text))
     End Sub
 
     #Region "Propriedades das telas"
