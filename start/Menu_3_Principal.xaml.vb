@@ -282,6 +282,7 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Inventário", "Relatorio_Inventario", Function() New Tela_Rel_Inventário)
         Entrada(SubMenu_Relatorios, "Estoque e Vendas por Grade", "Relatorio_Estoque_Vendas_Grade", Function() New Tela_Rel_Estoque_Vendas_Grade)
         Entrada(SubMenu_Relatorios, "Comissões por Venda", "Relatorio_Comissoes_Por_Venda", Function() New Tela_Rel_Comissoes_Por_Venda)
+        Entrada(SubMenu_Relatorios, "Financeiro Diário", "Relatorio_Financeiro_Diario", Function() New Rel_Financeiro_Diario)
         Menu_Principal.Movimento.Items.Add(SubMenu_Fiscal_SAT)
         Entrada(SubMenu_Fiscal_SAT, "Exportar XML do SAT", "SAT_Exportar_XML", Function() New Tela_SAT_Exportar_XML)
         Entrada(SubMenu_Fiscal_SAT, "Extrair Log", "SAT_Log", Function() New Tela_SAT_Log)
