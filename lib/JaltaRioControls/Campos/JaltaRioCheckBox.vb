@@ -114,6 +114,7 @@ Public Class JaltaRioCheckBox
     End Sub
 
     Private Sub Guardar_Valor()
+        If BindingOperations.GetBindingExpression(Me, Binding_Propriedade_DependenciaProperty) IsNot Nothing Then Binding_Propriedade_Dependencia = (IsChecked = True)
         If _Atualizando Then Return
         If BindingOperations.GetBindingExpression(Me, Valor_SalvarProperty) Is Nothing AndAlso Valor_Salvar Is Nothing Then Return
         _Atualizando = True
@@ -697,7 +698,9 @@ Public Class JaltaRioCheckBox
         End Set
     End Property
 
-    Public Shared ReadOnly Binding_Propriedade_DependenciaProperty As DependencyProperty = DependencyProperty.Register("Binding_Propriedade_Dependencia", GetType(Object), GetType(JaltaRioCheckBox))
+    ''' <summary>A value bound both ways to the box: the box shows it ticked when it is True and gives back whether it is ticked.</summary>
+    Public Shared ReadOnly Binding_Propriedade_DependenciaProperty As DependencyProperty = DependencyProperty.Register("Binding_Propriedade_Dependencia", GetType(Object), GetType(JaltaRioCheckBox),
+        New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, Sub(d, e) If e.NewValue IsNot Nothing Then CType(d, JaltaRioCheckBox).IsChecked = CBool(e.NewValue)))
     Public Property Binding_Propriedade_Dependencia As Object
         Get
             Return CType(GetValue(Binding_Propriedade_DependenciaProperty), Object)

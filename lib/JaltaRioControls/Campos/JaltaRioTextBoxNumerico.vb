@@ -98,6 +98,7 @@ Public Class JaltaRioTextBoxNumerico
     Private Shared Sub Valor_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
         Dim Campo As JaltaRioTextBoxNumerico = CType(d, JaltaRioTextBoxNumerico)
         If Not Campo._Atualizando Then Campo.Mostrar_Valor()
+        If BindingOperations.GetBindingExpression(Campo, Binding_Propriedade_DependenciaProperty) IsNot Nothing Then Campo.Binding_Propriedade_Dependencia = Campo.Valor
         Campo.RaiseEvent(New RoutedEventArgs(Valor_ChangedEvent, Campo))
     End Sub
 
@@ -433,7 +434,9 @@ Public Class JaltaRioTextBoxNumerico
         End Set
     End Property
 
-    Public Shared ReadOnly Binding_Propriedade_DependenciaProperty As DependencyProperty = DependencyProperty.Register("Binding_Propriedade_Dependencia", GetType(Object), GetType(JaltaRioTextBoxNumerico))
+    ''' <summary>A value bound both ways to the field: the field shows it and gives back the value typed.</summary>
+    Public Shared ReadOnly Binding_Propriedade_DependenciaProperty As DependencyProperty = DependencyProperty.Register("Binding_Propriedade_Dependencia", GetType(Object), GetType(JaltaRioTextBoxNumerico),
+        New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, Sub(d, e) If e.NewValue IsNot Nothing Then CType(d, JaltaRioTextBoxNumerico).Valor = Convert.ToDecimal(e.NewValue)))
     Public Property Binding_Propriedade_Dependencia As Object
         Get
             Return CType(GetValue(Binding_Propriedade_DependenciaProperty), Object)

@@ -382,9 +382,56 @@ Public Class Classe_Funcionarios
         End Get
         Set(value As Funcionarios)
             MyBase.Linha = value
-            For Each Nome In {"Controlador_Segurancas", "Controlador_Permissoes", "Controlador_Situacoes_OS", "Controlador_Historico", "Controlador_Tab_Bloqueadas", "Lista_Caixas_Padrao", "Permite_Selecionar_Caixa_Detalhe"}
+            For Each Nome In {"Controlador_Segurancas", "Controlador_Permissoes", "Controlador_Situacoes_OS", "Controlador_Historico", "Controlador_Tab_Bloqueadas", "Lista_Caixas_Padrao", "Permite_Selecionar_Caixa_Detalhe",
+                      "Comissao_Vendas_Padrao_Vista", "Comissao_Vendas_Padrao_Prazo", "Comissao_Servicos_Padrao_Vista", "Comissao_Vendas_2_Vista", "Comissao_Servicos_2_Vista"}
                 Envia_Propriedade_Alterada(Nome)
             Next
+        End Set
+    End Property
+
+    ''' <summary>The commission rates of the row, which the commission tab binds on the controller.</summary>
+    Public Property Comissao_Vendas_Padrao_Vista As Decimal
+        Get
+            Return If(Linha Is Nothing, 0D, Linha.Comissao_Vendas_Padrao_Vista)
+        End Get
+        Set(value As Decimal)
+            If Linha IsNot Nothing Then Linha.Comissao_Vendas_Padrao_Vista = value
+        End Set
+    End Property
+
+    Public Property Comissao_Vendas_Padrao_Prazo As Decimal
+        Get
+            Return If(Linha Is Nothing, 0D, Linha.Comissao_Vendas_Padrao_Prazo)
+        End Get
+        Set(value As Decimal)
+            If Linha IsNot Nothing Then Linha.Comissao_Vendas_Padrao_Prazo = value
+        End Set
+    End Property
+
+    Public Property Comissao_Servicos_Padrao_Vista As Decimal
+        Get
+            Return If(Linha Is Nothing, 0D, Linha.Comissao_Servicos_Padrao_Vista)
+        End Get
+        Set(value As Decimal)
+            If Linha IsNot Nothing Then Linha.Comissao_Servicos_Padrao_Vista = value
+        End Set
+    End Property
+
+    Public Property Comissao_Vendas_2_Vista As Decimal
+        Get
+            Return If(Linha Is Nothing, 0D, Linha.Comissao_Vendas_2_Vista)
+        End Get
+        Set(value As Decimal)
+            If Linha IsNot Nothing Then Linha.Comissao_Vendas_2_Vista = value
+        End Set
+    End Property
+
+    Public Property Comissao_Servicos_2_Vista As Decimal
+        Get
+            Return If(Linha Is Nothing, 0D, Linha.Comissao_Servicos_2_Vista)
+        End Get
+        Set(value As Decimal)
+            If Linha IsNot Nothing Then Linha.Comissao_Servicos_2_Vista = value
         End Set
     End Property
 
