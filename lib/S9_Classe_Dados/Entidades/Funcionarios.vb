@@ -306,4 +306,37 @@ Public Class Funcionarios
         End Set
     End Property
 
+    Private _Telefone As String
+    ''' <summary>The employee's telephone (the register's Cadastrais tab).</summary>
+    Public Property Telefone As String
+        Get
+            Return _Telefone
+        End Get
+        Set(value As String)
+            SetProperty(_Telefone, value)
+        End Set
+    End Property
+
+    Private _Email As String
+    ''' <summary>The employee's e-mail address (the register's Cadastrais tab).</summary>
+    Public Property Email As String
+        Get
+            Return _Email
+        End Get
+        Set(value As String)
+            SetProperty(_Email, value)
+        End Set
+    End Property
+
+    Private _Obs As String
+    ''' <summary>Remarks on the employee (the register's Cadastrais tab).</summary>
+    Public Property Obs As String
+        Get
+            Return _Obs
+        End Get
+        Set(value As String)
+            SetProperty(_Obs, value)
+        End Set
+    End Property
+
 End Class
