@@ -562,4 +562,77 @@ Public Class Filiais
         End Set
     End Property
 
+    ' Address phone and number (the duplicate and receipt prints read them).
+    Private _Telefone As String
+    Public Property Telefone As String
+        Get
+            Return _Telefone
+        End Get
+        Set(value As String)
+            SetProperty(_Telefone, value)
+        End Set
+    End Property
+
+    Private _Numero As String
+    Public Property Numero As String
+        Get
+            Return _Numero
+        End Get
+        Set(value As String)
+            SetProperty(_Numero, value)
+        End Set
+    End Property
+
+    ' The names the exit screens take (Venda Rápida, Saídas 1 to 3; blank: the screen's own name).
+    Private _Nome_Venda_Rapida As String
+    Public Property Nome_Venda_Rapida As String
+        Get
+            Return _Nome_Venda_Rapida
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Venda_Rapida, value)
+        End Set
+    End Property
+
+    Private _Nome_Saidas_1 As String
+    Public Property Nome_Saidas_1 As String
+        Get
+            Return _Nome_Saidas_1
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Saidas_1, value)
+        End Set
+    End Property
+
+    Private _Nome_Saidas_2 As String
+    Public Property Nome_Saidas_2 As String
+        Get
+            Return _Nome_Saidas_2
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Saidas_2, value)
+        End Set
+    End Property
+
+    Private _Nome_Saidas_3 As String
+    Public Property Nome_Saidas_3 As String
+        Get
+            Return _Nome_Saidas_3
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Saidas_3, value)
+        End Set
+    End Property
+
+    ' Whether the operations of pre-sales of the branch may be effected (move the stock).
+    Private _Permitir_Efetivar_PV As Boolean
+    Public Property Permitir_Efetivar_PV As Boolean
+        Get
+            Return _Permitir_Efetivar_PV
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Permitir_Efetivar_PV, value)
+        End Set
+    End Property
+
 End Class
