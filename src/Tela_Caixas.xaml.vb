@@ -56,6 +56,7 @@ Public Class Tela_Caixas
     Public Sub Configura(Tela_Pai As Tela_Busca_Simples) Implements ITela_Edicao_Local.Configura
         _Tela_Busca = Tela_Pai
         _Controlador = _Tela_Busca.Controlador
+        DataContext = _Controlador
 
         ' Gets the instances already placed in Slider_Menu by the XAML. Every one except the
         ' withdrawal control receives this screen as Tela_Pai.

@@ -95,6 +95,7 @@ Public Class Tela_Cartoes
         Tela_Busca = Tela_Pai
 
         Controlador = Tela_Busca.Controlador
+        DataContext = Controlador
         Busca_Lateral.DataContext = Controlador
 
         _UC_Cartoes_Geral = Slider_Menu.Retorna_UserControl(Of UC_Cartoes_Geral)()

@@ -61,6 +61,7 @@ Public Class Tela_Contas_Bancarias
             Me.Tela_Busca = CType(Tela_Pai, Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Contas_Bancarias, S9_Classe_Dados.Contas_Bancarias, Classe_Contas_Bancarias, Tela_Contas_Bancarias))
             Me.Menu_Pai = Me.Tela_Busca.Menu_Pai
             Me._Controlador = Me.Tela_Busca.Controlador
+            Me.DataContext = Me.Controlador
         End If
         If Me.Controlador Is Nothing Then
             Me._Controlador = New Classe_Contas_Bancarias
