@@ -1,0 +1,32 @@
+Imports S9_Ambiente.Enumerador
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports S9_Excecao.Excecoes.Validacao
+Imports Xunit
+
+Public Class Conta_Caderno_Testes
+
+    <Fact>
+    Public Sub Lancamento_Grava_A_Compra_Do_Cliente_E_O_Saldo_E_O_Que_Fica_Em_Aberto()
+        Dim Compra As New View_Financeiro_Contas_Busca_Conta_Caderno With {.Data_Emissao = New Date(2026, 6, 1), .Valor_Base = 80D, .Qtde_Base = 2D}
+        Classe_Financeiro_Conta_Caderno_v2.Preencher_Linha(Compra, 1, 7, 3, 0, 12, "345", 9, 4, 5, "1234", Nothing)
+        Assert.Equal({1, 7, 3, 12, 9, 4, 5}, {Compra.Ordem_Filial, Compra.Ordem_Cli_For, Compra.Ordem_Vendedor1, Compra.Ordem_Movimento, Compra.Ordem_Prod_Serv, Compra.Ordem_Cor, Compra.Ordem_Tamanho})
+        Assert.Equal("345", Compra.Codigo_Sequencia)
+        Assert.Equal("S", Compra.Tipo_Operacao)
+
+        Dim Paga As New View_Financeiro_Contas_Busca_Conta_Caderno With {.Tipo_Operacao = "S", .Valor_Base = 50D, .Valor_Pago = 30D}
+        Dim Devolucao As New View_Financeiro_Contas_Busca_Conta_Caderno With {.Data_Emissao = Date.Today, .Valor_Base = 15D}
+        Classe_Financeiro_Conta_Caderno_v2.Preencher_Linha(Devolucao, 1, 7, 0, 0, 0, Nothing, 0, 0, 0, Nothing, Tipo_Operacao.Entrada)
+        Assert.Equal(80D + 20D - 15D, Classe_Financeiro_Conta_Caderno_v2.Saldo({Compra, Paga, Devolucao}))
+    End Sub
+
+    <Fact>
+    Public Sub Lancamento_Sem_Cliente_Ou_Com_Valor_Abaixo_Do_Pago_Nao_E_Gravado()
+        Dim Linha As New View_Financeiro_Contas_Busca_Conta_Caderno With {.Data_Emissao = Date.Today, .Valor_Base = 10D, .Valor_Pago = 20D}
+        Assert.Equal("Cliente", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Classe_Financeiro_Conta_Caderno_v2.Preencher_Linha(Linha, 1, 0, 0, 0, 0, Nothing, 0, 0, 0, Nothing, Nothing)).Nome_Campo)
+        Assert.Equal("Valor Base", Assert.Throws(Of Campo_Incorreto)(Sub() Classe_Financeiro_Conta_Caderno_v2.Preencher_Linha(Linha, 1, 7, 0, 0, 0, Nothing, 0, 0, 0, Nothing, Nothing)).Nome_Campo)
+        Linha.Valor_Pago = 0D
+        Assert.Equal("Qtde.", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Classe_Financeiro_Conta_Caderno_v2.Preencher_Linha(Linha, 1, 7, 0, 0, 0, Nothing, 9, 0, 0, "1234", Nothing)).Nome_Campo)
+    End Sub
+
+End Class
