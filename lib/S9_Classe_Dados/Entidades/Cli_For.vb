@@ -396,6 +396,16 @@ Public Class Cli_For
         End Set
     End Property
 
+    Private _Mensagem_Boleto_Laser As String
+    Public Property Mensagem_Boleto_Laser As String
+        Get
+            Return _Mensagem_Boleto_Laser
+        End Get
+        Set(value As String)
+            SetProperty(_Mensagem_Boleto_Laser, value)
+        End Set
+    End Property
+
     Private _Numero As String
     Public Property Numero As String
         Get
