@@ -133,6 +133,16 @@ Public Class Classe_Cli_For
 
     ''' <summary>Writes the row, and its photo when it was read or changed.</summary>
     Public Overrides Sub Gravar_Linha()
+        If Linha IsNot Nothing Then
+            Linha.Ordem_Classe = Classe_ProdServ.Ordem_Detalhe(Detalhe_Classe_Cli_For)
+            Linha.Ordem_Conta_Cobranca = Classe_ProdServ.Ordem_Detalhe(Detalhe_Conta_Bancaria)
+            Linha.Ordem_Operacao_Padrao_Entrada = Classe_ProdServ.Ordem_Detalhe(Detalhe_Op_Entrada)
+            Linha.Ordem_Operacao_Padrao_Saida = Classe_ProdServ.Ordem_Detalhe(Detalhe_Op_Saida)
+            Linha.Ordem_Transportadora = Classe_ProdServ.Ordem_Detalhe(Detalhe_Transportadora)
+            Linha.Ordem_Vendedor = Classe_ProdServ.Ordem_Detalhe(Detalhe_Vendedor1)
+            Linha.Ordem_Vendedor2 = Classe_ProdServ.Ordem_Detalhe(Detalhe_Vendedor2)
+            Linha.Ordem_Filial = Classe_ProdServ.Ordem_Detalhe(Detalhe_Filial)
+        End If
         MyBase.Gravar_Linha()
         If _Controlador_Fotos IsNot Nothing AndAlso _Controlador_Fotos.Linha IsNot Nothing AndAlso (_Controlador_Fotos.Linha.Ordem <> 0 OrElse Not String.IsNullOrEmpty(_Controlador_Fotos.Linha.Foto)) Then
             _Controlador_Fotos.Gravar(Linha.Ordem)
@@ -468,6 +478,25 @@ Public Class Classe_Cli_For
 #End Region
 
 #Region "Linha"
+    ''' <summary>Another row becomes current: the code fields bound to the register show its choices (Gravar_Linha puts them back).</summary>
+    Public Overrides Property Linha As Cli_For
+        Get
+            Return MyBase.Linha
+        End Get
+        Set(value As Cli_For)
+            MyBase.Linha = value
+            If value Is Nothing Then Exit Property
+            Classe_ProdServ.Ler_Detalhe(Detalhe_Classe_Cli_For, value.Ordem_Classe)
+            Classe_ProdServ.Ler_Detalhe(Detalhe_Conta_Bancaria, value.Ordem_Conta_Cobranca)
+            Classe_ProdServ.Ler_Detalhe(Detalhe_Op_Entrada, value.Ordem_Operacao_Padrao_Entrada)
+            Classe_ProdServ.Ler_Detalhe(Detalhe_Op_Saida, value.Ordem_Operacao_Padrao_Saida)
+            Classe_ProdServ.Ler_Detalhe(Detalhe_Transportadora, value.Ordem_Transportadora)
+            Classe_ProdServ.Ler_Detalhe(Detalhe_Vendedor1, value.Ordem_Vendedor)
+            Classe_ProdServ.Ler_Detalhe(Detalhe_Vendedor2, value.Ordem_Vendedor2)
+            Classe_ProdServ.Ler_Detalhe(Detalhe_Filial, value.Ordem_Filial)
+        End Set
+    End Property
+
     ''' <summary>A new customer, active, with no code yet.</summary>
     Public Overrides Sub Nova_Linha()
         MyBase.Nova_Linha()

@@ -460,11 +460,11 @@ Public Class Classe_ProdServ
         Next
     End Sub
 
-    Private Shared Sub Ler_Detalhe(Detalhe As Detalhes_Sub_Tabela, Ordem As Integer)
+    Friend Shared Sub Ler_Detalhe(Detalhe As Detalhes_Sub_Tabela, Ordem As Integer)
         If Ordem = 0 Then Detalhe.Inicializar() Else Detalhe.Valor_Salvar = Ordem
     End Sub
 
-    Private Shared Function Ordem_Detalhe(Detalhe As Detalhes_Sub_Tabela) As Integer
+    Friend Shared Function Ordem_Detalhe(Detalhe As Detalhes_Sub_Tabela) As Integer
         Return If(IsNumeric(Detalhe.Valor_Salvar), CInt(Detalhe.Valor_Salvar), 0)
     End Function
 
