@@ -196,6 +196,7 @@ Namespace Enumerador
         Cidades
         MalaDireta
         Movimento_Ordem_Servico_Lancamento_Configuracoes
+        Contas_Receber
     End Enum
 
 End Namespace
