@@ -599,6 +599,39 @@ Public Class Operacoes
         End Set
     End Property
 
+    Private _Serie_Nota As String
+    ''' <summary>The series of the notes the operation issues (the fiscal tab).</summary>
+    Public Property Serie_Nota As String
+        Get
+            Return _Serie_Nota
+        End Get
+        Set(value As String)
+            SetProperty(_Serie_Nota, value)
+        End Set
+    End Property
+
+    Private _Subserie_Nota As String
+    ''' <summary>The subseries of the notes the operation issues.</summary>
+    Public Property Subserie_Nota As String
+        Get
+            Return _Subserie_Nota
+        End Get
+        Set(value As String)
+            SetProperty(_Subserie_Nota, value)
+        End Set
+    End Property
+
+    Private _CFPS As String
+    ''' <summary>The CFPS code of the operation (whole number).</summary>
+    Public Property CFPS As String
+        Get
+            Return _CFPS
+        End Get
+        Set(value As String)
+            SetProperty(_CFPS, value)
+        End Set
+    End Property
+
     ''' <summary>Entrada_Saida ("E" or "S") read as the operation type.</summary>
     <NotMapped>
     Public Property Tipo_Operacao As S9_Ambiente.Enumerador.Tipos_Operacao
