@@ -62,19 +62,13 @@ Public Class Classe_Alteracao_Preco
         End Get
     End Property
 
-    Private Shared Function Chave(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Dim Valor = Detalhe.Valor_Salvar
-        If Valor Is Nothing OrElse Not IsNumeric(Valor) Then Return 0
-        Return CInt(Valor)
-    End Function
-
     ''' <summary>Lists the products Filtro takes (with the keys of the filters chosen) with their prices in its tables.</summary>
     Public Sub Inicializa_Controlador_Lista_Produtos(Filtro As Classe_Alteracao_Preco_Filtro)
         With Filtro
-            .Ordem_Prod_Serv = Chave(Detalhe_Prod_Serv) : .Ordem_Classe = Chave(Detalhe_Classe) : .Ordem_Subclasse = Chave(Detalhe_SubClasse)
-            .Ordem_Grupo = Chave(Detalhe_Grupo) : .Ordem_Familia = Chave(Detalhe_Familia) : .Ordem_Fabricante = Chave(Detalhe_Fabricante)
-            .Ordem_Pesquisa1 = Chave(Detalhe_Pesquisa1) : .Ordem_Pesquisa2 = Chave(Detalhe_Pesquisa2) : .Ordem_Pesquisa3 = Chave(Detalhe_Pesquisa3)
-            .Ordem_Fornecedor = Chave(Detalhe_Fornecedor) : .Ordem_Filial = Chave(Detalhe_Filial)
+            .Ordem_Prod_Serv = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Prod_Serv) : .Ordem_Classe = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Classe) : .Ordem_Subclasse = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_SubClasse)
+            .Ordem_Grupo = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Grupo) : .Ordem_Familia = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Familia) : .Ordem_Fabricante = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Fabricante)
+            .Ordem_Pesquisa1 = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Pesquisa1) : .Ordem_Pesquisa2 = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Pesquisa2) : .Ordem_Pesquisa3 = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Pesquisa3)
+            .Ordem_Fornecedor = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Fornecedor) : .Ordem_Filial = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Filial)
         End With
         Dim Tabela1 = Filtro.Ordem_Tabela_Preco1, Tabela2 = Filtro.Ordem_Tabela_Preco2
         Dim Linhas As New List(Of View_Prod_Serv_Alteracao_Precos)

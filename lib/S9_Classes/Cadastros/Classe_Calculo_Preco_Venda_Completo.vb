@@ -77,16 +77,10 @@ Public Class Classe_Calculo_Preco_Venda_Completo
 
     Private Function Filtros() As Filtro_Produtos_Preco
         Return New Filtro_Produtos_Preco With {
-            .Ordem_Prod_Serv = Chave(Detalhe_Produto), .Ordem_Classe = Chave(Detalhe_Classe), .Ordem_Subclasse = Chave(Detalhe_SubClasse),
-            .Ordem_Grupo = Chave(Detalhe_Grupo), .Ordem_Familia = Chave(Detalhe_Familia), .Ordem_Pesquisa1 = Chave(Detalhe_Pesquisa1),
-            .Ordem_Pesquisa2 = Chave(Detalhe_Pesquisa2), .Ordem_Pesquisa3 = Chave(Detalhe_Pesquisa3), .Ordem_Fornecedor = Chave(Detalhe_Fornecedor),
-            .Ordem_Fabricante = Chave(Detalhe_Fabricante)}
-    End Function
-
-    Private Shared Function Chave(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Dim Valor = Detalhe.Valor_Salvar
-        If Valor Is Nothing OrElse Not IsNumeric(Valor) Then Return 0
-        Return CInt(Valor)
+            .Ordem_Prod_Serv = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Produto), .Ordem_Classe = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Classe), .Ordem_Subclasse = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_SubClasse),
+            .Ordem_Grupo = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Grupo), .Ordem_Familia = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Familia), .Ordem_Pesquisa1 = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Pesquisa1),
+            .Ordem_Pesquisa2 = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Pesquisa2), .Ordem_Pesquisa3 = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Pesquisa3), .Ordem_Fornecedor = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Fornecedor),
+            .Ordem_Fabricante = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Fabricante)}
     End Function
 
     ''' <summary>Lists the products of the filters with their costs and the prices calculated for the destination table.</summary>

@@ -134,14 +134,14 @@ Public Class Classe_Cli_For
     ''' <summary>Writes the row, and its photo when it was read or changed.</summary>
     Public Overrides Sub Gravar_Linha()
         If Linha IsNot Nothing Then
-            Linha.Ordem_Classe = Classe_ProdServ.Ordem_Detalhe(Detalhe_Classe_Cli_For)
-            Linha.Ordem_Conta_Cobranca = Classe_ProdServ.Ordem_Detalhe(Detalhe_Conta_Bancaria)
-            Linha.Ordem_Operacao_Padrao_Entrada = Classe_ProdServ.Ordem_Detalhe(Detalhe_Op_Entrada)
-            Linha.Ordem_Operacao_Padrao_Saida = Classe_ProdServ.Ordem_Detalhe(Detalhe_Op_Saida)
-            Linha.Ordem_Transportadora = Classe_ProdServ.Ordem_Detalhe(Detalhe_Transportadora)
-            Linha.Ordem_Vendedor = Classe_ProdServ.Ordem_Detalhe(Detalhe_Vendedor1)
-            Linha.Ordem_Vendedor2 = Classe_ProdServ.Ordem_Detalhe(Detalhe_Vendedor2)
-            Linha.Ordem_Filial = Classe_ProdServ.Ordem_Detalhe(Detalhe_Filial)
+            Linha.Ordem_Classe = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Classe_Cli_For)
+            Linha.Ordem_Conta_Cobranca = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Conta_Bancaria)
+            Linha.Ordem_Operacao_Padrao_Entrada = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Op_Entrada)
+            Linha.Ordem_Operacao_Padrao_Saida = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Op_Saida)
+            Linha.Ordem_Transportadora = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Transportadora)
+            Linha.Ordem_Vendedor = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Vendedor1)
+            Linha.Ordem_Vendedor2 = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Vendedor2)
+            Linha.Ordem_Filial = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Filial)
         End If
         MyBase.Gravar_Linha()
         If _Controlador_Fotos IsNot Nothing AndAlso _Controlador_Fotos.Linha IsNot Nothing AndAlso (_Controlador_Fotos.Linha.Ordem <> 0 OrElse Not String.IsNullOrEmpty(_Controlador_Fotos.Linha.Foto)) Then

@@ -464,27 +464,23 @@ Public Class Classe_ProdServ
         If Ordem = 0 Then Detalhe.Inicializar() Else Detalhe.Valor_Salvar = Ordem
     End Sub
 
-    Friend Shared Function Ordem_Detalhe(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return If(IsNumeric(Detalhe.Valor_Salvar), CInt(Detalhe.Valor_Salvar), 0)
-    End Function
-
     ''' <summary>Puts the code fields' choices and the sort key of the code into the item before it is written.</summary>
     Private Sub Detalhes_Para_Linha()
-        Linha.Ordem_Classe = Ordem_Detalhe(Detalhe_Classe)
-        Linha.Ordem_Subclasse = Ordem_Detalhe(Detalhe_Subclasse)
-        Linha.Ordem_Grupo = Ordem_Detalhe(Detalhe_Grupo)
-        Linha.Ordem_Familia = Ordem_Detalhe(Detalhe_Familia)
-        Linha.Ordem_Fabricante = Ordem_Detalhe(Detalhe_Fabricante)
-        Linha.Ordem_Moeda = Ordem_Detalhe(Detalhe_Moeda)
-        Linha.Ordem_Unidade_Venda = Ordem_Detalhe(Detalhe_Unidade_Venda)
-        Linha.Ordem_Pesquisa1 = Ordem_Detalhe(Detalhe_Pesquisa1)
-        Linha.Ordem_Pesquisa2 = Ordem_Detalhe(Detalhe_Pesquisa2)
-        Linha.Ordem_Pesquisa3 = Ordem_Detalhe(Detalhe_Pesquisa3)
-        Linha.Ordem_Mensagem_Nota = Ordem_Detalhe(Detalhe_Mensagens_Nota)
-        Linha.Ordem_Classe_Imposto_Saida = Ordem_Detalhe(Detalhe_Classe_Imposto_Saida)
-        Linha.Ordem_Classe_Imposto_Entrada = Ordem_Detalhe(Detalhe_Classe_Imposto_Entrada)
-        Linha.Ordem_NCM = Ordem_Detalhe(Detalhe_NCM)
-        Linha.Ordem_NBS = Ordem_Detalhe(Detalhe_NBS)
+        Linha.Ordem_Classe = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Classe)
+        Linha.Ordem_Subclasse = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Subclasse)
+        Linha.Ordem_Grupo = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Grupo)
+        Linha.Ordem_Familia = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Familia)
+        Linha.Ordem_Fabricante = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Fabricante)
+        Linha.Ordem_Moeda = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Moeda)
+        Linha.Ordem_Unidade_Venda = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Unidade_Venda)
+        Linha.Ordem_Pesquisa1 = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Pesquisa1)
+        Linha.Ordem_Pesquisa2 = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Pesquisa2)
+        Linha.Ordem_Pesquisa3 = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Pesquisa3)
+        Linha.Ordem_Mensagem_Nota = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Mensagens_Nota)
+        Linha.Ordem_Classe_Imposto_Saida = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Classe_Imposto_Saida)
+        Linha.Ordem_Classe_Imposto_Entrada = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Classe_Imposto_Entrada)
+        Linha.Ordem_NCM = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_NCM)
+        Linha.Ordem_NBS = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_NBS)
         Linha.Codigo_Ordenacao = Gera_Ordenacao(Linha.Codigo)
     End Sub
 

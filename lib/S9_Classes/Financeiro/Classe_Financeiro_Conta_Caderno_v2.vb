@@ -127,8 +127,8 @@ Public Class Classe_Financeiro_Conta_Caderno_v2
     ''' <summary>Writes the entry (Preencher_Linha checks it first).</summary>
     Public Overrides Sub Gravar_Linha()
         If Linha Is Nothing Then Throw New Campo_Obrigatorio_Branco("Cliente")
-        Preencher_Linha(Linha, Ordem(Detalhe_Filial), Ordem(Detalhe_Cli_For), Ordem(Detalhe_Vendedor), Ordem(Detalhe_Vendedor2),
-                        Ordem(Detalhe_Movimento), CStr(Detalhe_Movimento.Valor_Chave), Ordem_Prod_Serv, Ordem_Cor, Ordem_Tamanho, Codigo_Prod_Serv, Saida_Ou_Entrada)
+        Preencher_Linha(Linha, Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Filial), Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Cli_For), Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Vendedor), Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Vendedor2),
+                        Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Movimento), CStr(Detalhe_Movimento.Valor_Chave), Ordem_Prod_Serv, Ordem_Cor, Ordem_Tamanho, Codigo_Prod_Serv, Saida_Ou_Entrada)
         MyBase.Gravar_Linha()
     End Sub
 
@@ -157,9 +157,5 @@ Public Class Classe_Financeiro_Conta_Caderno_v2
             RaiseEvent Ocorreu_Erro(Ex)
         End Try
     End Sub
-
-    Private Shared Function Ordem(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe)
-    End Function
 
 End Class

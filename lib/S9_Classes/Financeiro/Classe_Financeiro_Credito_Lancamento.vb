@@ -59,14 +59,10 @@ Public Class Classe_Financeiro_Credito_Lancamento
         Linha.Data = Date.Today
     End Sub
 
-    Private Shared Function Ordem_De(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return If(Detalhe.Valor_Salvar Is Nothing OrElse Not IsNumeric(Detalhe.Valor_Salvar), 0, CInt(Detalhe.Valor_Salvar))
-    End Function
-
     ''' <summary>The credit entries of the customer chosen (every customer when none) and of the branch chosen, that pass Filtro_Busca, latest first.</summary>
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
-        Dim Cli_For = Ordem_De(Detalhe_Cli_For)
-        Dim Filial = Ordem_De(Detalhe_Filial)
+        Dim Cli_For = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Cli_For)
+        Dim Filial = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Filial)
         Return Filtro_Busca.Filtrar(Contexto_Pesquisa.Set(Of View_Financeiro_Credito)()).
             Where(Function(V) (Cli_For = 0 OrElse V.Ordem_Cli_For = Cli_For) AndAlso (Filial = 0 OrElse V.Ordem_Filial = Filial)).
             OrderByDescending(Function(V) V.Data).ThenByDescending(Function(V) V.Ordem)
@@ -112,9 +108,9 @@ Public Class Classe_Financeiro_Credito_Lancamento
     ''' </summary>
     Public Overrides Sub Gravar_Linha()
         If Linha Is Nothing Then Throw New Campo_Obrigatorio_Branco("Conta")
-        Dim Filial = Ordem_De(Detalhe_Filial)
-        Dim Cli_For = Ordem_De(Detalhe_Cli_For)
-        Dim Plano = Ordem_De(Detalhe_Plano_Contas3)
+        Dim Filial = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Filial)
+        Dim Cli_For = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Cli_For)
+        Dim Plano = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Plano_Contas3)
         If Filial = 0 Then Throw New Campo_Obrigatorio_Branco("Filial")
         If Cli_For = 0 Then Throw New Campo_Obrigatorio_Branco("Cli_For")
         If Plano = 0 Then Throw New Campo_Obrigatorio_Branco("Plano")

@@ -39,19 +39,13 @@ Public Class Classe_Movimento_Prod_Serv_Fracionamento_Configuracoes
 
     ''' <summary>Takes the operations chosen into the settings.</summary>
     Public Sub Seta_Configuracoes()
-        OPERACAO_ENTRADA_PADRAO = Chave(Detalhe_Operacao_Entrada)
-        OPERACAO_SAIDA_PADRAO = Chave(Detalhe_Operacao_Saida)
+        OPERACAO_ENTRADA_PADRAO = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Operacao_Entrada)
+        OPERACAO_SAIDA_PADRAO = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Operacao_Saida)
     End Sub
 
     ''' <summary>Writes the settings; Aguardar is kept for the callers (the writing is always done at once).</summary>
     Public Sub Salvar_Configuracoes(Optional Aguardar As Boolean = True)
         Gravar_Lista_Sync()
     End Sub
-
-    Private Shared Function Chave(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Dim Valor = Detalhe.Valor_Salvar
-        If Valor Is Nothing OrElse Not IsNumeric(Valor) Then Return 0
-        Return CInt(Valor)
-    End Function
 
 End Class

@@ -50,15 +50,9 @@ Public Class Classe_Movimento_Prod_Serv_VEF_Configuracoes
 
     ''' <summary>Takes the operations chosen into the settings and writes them.</summary>
     Public Sub Salvar_Configuracoes()
-        OPERACAO_PADRAO_ENTRADA = Chave(Detalhe_Operacao_Entrada)
-        OPERACAO_PADRAO_SAIDA = Chave(Detalhe_Operacao_Saida)
+        OPERACAO_PADRAO_ENTRADA = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Operacao_Entrada)
+        OPERACAO_PADRAO_SAIDA = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Operacao_Saida)
         Gravar_Lista_Sync()
     End Sub
-
-    Private Shared Function Chave(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Dim Valor = Detalhe.Valor_Salvar
-        If Valor Is Nothing OrElse Not IsNumeric(Valor) Then Return 0
-        Return CInt(Valor)
-    End Function
 
 End Class

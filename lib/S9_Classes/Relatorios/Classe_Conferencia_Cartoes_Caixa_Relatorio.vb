@@ -27,7 +27,7 @@ Public Class Classe_Conferencia_Cartoes_Caixa_Relatorio
 
         Public Sub New()
             AddHandler Detalhe_Filial.Valor_SalvarChanged, Sub()
-                                                               Dim Filial = Ordem_De(Detalhe_Filial)
+                                                               Dim Filial = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Filial)
                                                                Detalhe_Caixa.Filtro = Function(C) C.Ordem_Filial = Filial
                                                            End Sub
         End Sub
@@ -46,10 +46,6 @@ Public Class Classe_Conferencia_Cartoes_Caixa_Relatorio
     Public Sub New(Tipo_Relatorio As Tipo_Relacionamentos_Cheques_Caixa_Cartoes)
         Me.Tipo_Relatorio = Tipo_Relatorio
     End Sub
-
-    Private Shared Function Ordem_De(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return If(Detalhe.Valor_Salvar Is Nothing OrElse Not IsNumeric(Detalhe.Valor_Salvar), 0, CInt(Detalhe.Valor_Salvar))
-    End Function
 
     Private Shared Function Codigos(ParamArray Tipos As Tipos_Conta()) As List(Of String)
         Return Tipos.Select(Function(T) Classe_Financeiro_Contas_Filtros_v2.Codigo(T)).ToList()
@@ -78,15 +74,15 @@ Public Class Classe_Conferencia_Cartoes_Caixa_Relatorio
 
     ''' <summary>Branch and register required.</summary>
     Public Sub Validar()
-        If Ordem_De(Caixa.Detalhe_Filial) = 0 Then Throw New Campo_Obrigatorio_Branco("Filial", "O campo 'Filial' deve ser preenchido.")
-        If Ordem_De(Caixa.Detalhe_Caixa) = 0 Then Throw New Campo_Obrigatorio_Branco("Caixa", "O campo 'Caixa' deve ser preenchido.")
+        If Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Caixa.Detalhe_Filial) = 0 Then Throw New Campo_Obrigatorio_Branco("Filial", "O campo 'Filial' deve ser preenchido.")
+        If Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Caixa.Detalhe_Caixa) = 0 Then Throw New Campo_Obrigatorio_Branco("Caixa", "O campo 'Caixa' deve ser preenchido.")
     End Sub
 
     ''' <summary>The receivable accounts of the kinds listed still open in the register.</summary>
     Public Function Monta_Query(Contas As IQueryable(Of Financeiro_Contas)) As IQueryable(Of Financeiro_Contas)
         Dim Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber)
         Dim Aberto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
-        Dim Ordem_Caixa = Ordem_De(Caixa.Detalhe_Caixa)
+        Dim Ordem_Caixa = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Caixa.Detalhe_Caixa)
         Dim Tipos = Tipos_Listados()
         Return Contas.Where(Function(C) C.Ordem_Caixa = Ordem_Caixa AndAlso C.Pagar_Receber = Receber AndAlso C.Situacao = Aberto AndAlso Tipos.Contains(C.Tipo))
     End Function

@@ -117,13 +117,9 @@ Public Class Classe_Contas_Receber_Cliente_Atraso_Relatorio
     ''' <summary>The overdue accounts read by the last search, by customer and due date.</summary>
     Public Property Lista As New List(Of Linha_Cliente_Atraso)
 
-    Private Shared Function Ordem_De(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return If(Detalhe.Valor_Salvar Is Nothing OrElse Not IsNumeric(Detalhe.Valor_Salvar), 0, CInt(Detalhe.Valor_Salvar))
-    End Function
-
     ''' <summary>Branch and period required.</summary>
     Public Sub Validar()
-        If Ordem_De(Detalhe_Filial) = 0 Then Throw New Campo_Obrigatorio_Branco("Filial", "O campo 'Filial' deve ser preenchido.")
+        If Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Filial) = 0 Then Throw New Campo_Obrigatorio_Branco("Filial", "O campo 'Filial' deve ser preenchido.")
         Validar_Periodo()
     End Sub
 
@@ -134,7 +130,7 @@ Public Class Classe_Contas_Receber_Cliente_Atraso_Relatorio
     Public Function Monta_Query(Contas As IQueryable(Of Financeiro_Contas), Clientes As IQueryable(Of Cli_For), Hoje As Date) As IQueryable(Of Financeiro_Contas)
         Dim Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber)
         Dim Aberto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
-        Dim Filial = Ordem_De(Detalhe_Filial), Cliente = Ordem_De(Detalhe_Cliente), Classe = Ordem_De(Detalhe_Classe_Cliente), Conta = Ordem_De(Detalhe_Tipo)
+        Dim Filial = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Filial), Cliente = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Cliente), Classe = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Classe_Cliente), Conta = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Tipo)
         Dim De = Data_Inicial.Value.Date, Ate = Data_Final.Value.Date.AddDays(1)
         If Ate > Hoje.Date Then Ate = Hoje.Date
         Dim Consulta = Contas.Where(Function(C) C.Pagar_Receber = Receber AndAlso C.Situacao = Aberto AndAlso C.Ordem_Filial = Filial AndAlso

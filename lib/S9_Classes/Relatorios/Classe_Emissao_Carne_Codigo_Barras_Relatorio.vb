@@ -75,10 +75,6 @@ Public Class Classe_Emissao_Carne_Codigo_Barras_Relatorio
 
     Private _Ordens_Contas As New List(Of Integer)
 
-    Private Shared Function Ordem_De(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return If(Detalhe.Valor_Salvar Is Nothing OrElse Not IsNumeric(Detalhe.Valor_Salvar), 0, CInt(Detalhe.Valor_Salvar))
-    End Function
-
     ''' <summary>
     ''' The period is required when it counts (Data Inicial, Data Final); without a period a sale's sequence or a
     ''' customer is required (Núm. Sequência), so not every booklet of the company is printed at once.
@@ -87,7 +83,7 @@ Public Class Classe_Emissao_Carne_Codigo_Barras_Relatorio
         If Utiliza_Data = 1 Then
             If Not Data_De.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Inicial")
             If Not Data_Ate.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Final")
-        ElseIf String.IsNullOrWhiteSpace(Sequencia) AndAlso Ordem_De(Detalhe_Cliente) = 0 Then
+        ElseIf String.IsNullOrWhiteSpace(Sequencia) AndAlso Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Cliente) = 0 Then
             Throw New Campo_Obrigatorio_Branco("Núm. Sequência")
         End If
         If Not String.IsNullOrWhiteSpace(Sequencia) AndAlso Not IsNumeric(Sequencia) Then Throw New Campo_Incorreto("Núm. Sequência", "Informe o número da sequência.")
@@ -119,7 +115,7 @@ Public Class Classe_Emissao_Carne_Codigo_Barras_Relatorio
             Dim Aberto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
             Dim Carnes = {Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Carne), Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Carnê)}
             Dim Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Saida))
-            Dim Filial = Ordem_De(Detalhe_Filial), Cliente = Ordem_De(Detalhe_Cliente)
+            Dim Filial = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Filial), Cliente = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Cliente)
             Dim Com_Data = Utiliza_Data = 1
             Dim De = If(Data_De, Date.MinValue).Date, Ate = If(Data_Ate, Date.MaxValue).Date
             Dim Numero = If(String.IsNullOrWhiteSpace(Sequencia), 0, CInt(Sequencia))
