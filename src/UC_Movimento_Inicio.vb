@@ -1072,7 +1072,7 @@ Partial Public MustInherit Class UC_Movimento_Inicio(Of Tipo_Linha As Movimento_
             Dim Ordem_Filial = If(Ambiente.Filial_Atual.Instancia Is Nothing, 0, CInt(Ambiente.Filial_Atual.Instancia.Ordem))
             Dim Ordem As Integer
             Using Contexto As New S9DbContext(S9DbContext.Conexao)
-                Ordem = Contexto.Set(Of Movimento)().Where(Function(M) M.Sequencia = Sequencia AndAlso M.Tipo_Operacao = Tipo AndAlso (Ordem_Filial = 0 OrElse M.Ordem_Filial = Ordem_Filial)).
+                Ordem = Contexto.Set(Of Movimento)().Where(Function(M) M.Sequencia = Sequencia AndAlso M.Entrada_Saida = Tipo AndAlso (Ordem_Filial = 0 OrElse M.Ordem_Filial = Ordem_Filial)).
                             Select(Function(M) M.Ordem).FirstOrDefault()
                 If Ordem = 0 Then Throw New Exception("Nenhuma " & Me.Controlador_Movimento.Entrada_Saida_Minusculo & " com a sequência " & Sequencia & ".")
                 Me.Validar_Permissao_Busca_Sequencia(Contexto, Ordem)

@@ -43,7 +43,7 @@ Partial Public Module Funcoes_Util_Dados
                                (Ordem_Filial = 0 OrElse M.Ordem_Filial = Ordem_Filial) AndAlso M.Ordem <> Ordem_Movimento_Desconsiderar AndAlso
                                (Ordem_Tamanho = 0 OrElse I.Ordem_Tamanho = Ordem_Tamanho) AndAlso (Ordem_Cor = 0 OrElse I.Ordem_Cor = Ordem_Cor) AndAlso
                                (Ordem_Edicao = 0 OrElse I.Ordem_Edicao = Ordem_Edicao)
-                         Select I.Ordem, Sinal = If(M.Tipo_Operacao = Entrada, 1D, -1D), I.Quantidade
+                         Select I.Ordem, Sinal = If(M.Entrada_Saida = Entrada, 1D, -1D), I.Quantidade
         If Ordem_Prod_Serv_Lote <> 0 Then
             Return If((From E In Efetivados Join L In Lotes On L.Ordem_Movimento_Prod_Serv Equals E.Ordem
                        Where L.Ordem_Prod_Serv_Lote = Ordem_Prod_Serv_Lote

@@ -27,7 +27,7 @@ Public Class Alteracao_Preco_Testes
                         New Prod_Serv With {.Ordem = 3, .Nome = "C", .Ordem_Classe = 4}}.AsQueryable()
         Dim Fornecedores = {New Prod_Serv_Fornecedores With {.Ordem_Prod_Serv = 2, .Ordem_Cli_For = 7}}.AsQueryable()
         Dim Precos = {New Prod_Serv_Precos With {.Ordem_Prod_Serv = 1, .Ordem_Tabela_Preco = 1, .Preco = 4D}}.AsQueryable()
-        Dim Movimentos = {New Movimento With {.Ordem = 1, .Tipo_Operacao = "E", .Documento = "123"}}.AsQueryable()
+        Dim Movimentos = {New Movimento With {.Ordem = 1, .Entrada_Saida = "E", .Documento = "123"}}.AsQueryable()
         Dim Itens = {New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 3}}.AsQueryable()
         Dim Ordens = Function(F As Classe_Alteracao_Preco_Filtro) F.Aplicar(Produtos, Fornecedores, Precos, Itens, Movimentos).Select(Function(P) P.Ordem).ToArray()
 

@@ -8,7 +8,7 @@ Public Class Hub_Fiscal_Testes
 
     Private Shared Function Origem_Com_Itens() As Classe_Movimento_Saida_Tela_Saida
         Dim Origem As New Classe_Movimento_Saida_Tela_Saida
-        Origem.Linha = New Movimento With {.Ordem = 7, .Ordem_Cli_For = 3, .Ordem_Filial = 2, .Tipo_Operacao = "S", .Modelo_Nota = "55"}
+        Origem.Linha = New Movimento With {.Ordem = 7, .Ordem_Cli_For = 3, .Ordem_Filial = 2, .Entrada_Saida = "S", .Modelo_Nota = "55"}
         For Each Preco In {10D, 4D}
             Dim Item As New Movimento_Item_Saida
             Item.Linha_Banco_Dados.Tipo = "P"

@@ -76,7 +76,7 @@ Public Class Movimento_Saida_Testes
 
     <Fact>
     Public Sub Venda_Efetivada_Sai_Do_Estoque_E_Desefetivada_Volta()
-        Dim Venda As New Movimento With {.Ordem = 7, .Ordem_Filial = 1, .Tipo_Operacao = "S"}
+        Dim Venda As New Movimento With {.Ordem = 7, .Ordem_Filial = 1, .Entrada_Saida = "S"}
         Dim Item As New Movimento_Item_Saida With {.Quantidade = 3D}
         Item.Linha_Banco_Dados.Ordem_Movimento = 7
         Item.Linha_Banco_Dados.Ordem_Prod_Serv = 5
@@ -89,6 +89,20 @@ Public Class Movimento_Saida_Testes
         Classe_Movimento.Marcar_Estoque_Efetivado(Venda, {Item}, False)
         Assert.Equal(0D, Saldo())
         Assert.False(Venda.Efetivado_Estoque)
+    End Sub
+
+    ''' <summary>The sale screens ask the movement's kind (Linha.Tipo_Operacao) about the operation chosen; its direction stays apart.</summary>
+    <Fact>
+    Public Sub Operacao_Escolhida_Da_Ao_Movimento_O_Seu_Tipo()
+        Dim Consignado = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Saida.Venda_Consignado))
+        Dim Venda As New Classe_Movimento_Saida_Tela_Saida(True)
+        Venda.Linha = New Movimento With {.Entrada_Saida = "S"}
+
+        Venda.Controlador_Operacoes.Linha = New Operacoes With {.Ordem = 4, .Entrada_Saida = "S", .Tipo = Consignado}
+
+        Assert.True(Venda.Linha.Tipo_Operacao = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Saida.Venda_Consignado))
+        Assert.True(Venda.Operacao_Consignacao)
+        Assert.Equal(S9_Ambiente.Enumerador.Tipos_Operacao.Saida, Venda.Tipo_Operacao)
     End Sub
 
     Private Shared Function Movimento_Item_Estoque(Estoque As Func(Of Integer, Decimal), ParamArray Itens() As Movimento_Item) As String

@@ -23,10 +23,10 @@ Public Class Etiquetas_Prod_Serv_Testes
     <Fact>
     Public Sub Etiquetas_do_estoque_dao_o_saldo_da_filial_ou_as_entradas_do_periodo()
         Dim Movimentos As New List(Of Movimento) From {
-            New Movimento With {.Ordem = 1, .Ordem_Filial = 1, .Tipo_Operacao = "E", .Data = #2026-03-01#},
-            New Movimento With {.Ordem = 2, .Ordem_Filial = 1, .Tipo_Operacao = "S", .Data = #2026-03-10#},
-            New Movimento With {.Ordem = 3, .Ordem_Filial = 2, .Tipo_Operacao = "E", .Data = #2026-03-10#},
-            New Movimento With {.Ordem = 4, .Ordem_Filial = 1, .Tipo_Operacao = "E", .Data = #2026-03-20 15:00:00#}}
+            New Movimento With {.Ordem = 1, .Ordem_Filial = 1, .Entrada_Saida = "E", .Data = #2026-03-01#},
+            New Movimento With {.Ordem = 2, .Ordem_Filial = 1, .Entrada_Saida = "S", .Data = #2026-03-10#},
+            New Movimento With {.Ordem = 3, .Ordem_Filial = 2, .Entrada_Saida = "E", .Data = #2026-03-10#},
+            New Movimento With {.Ordem = 4, .Ordem_Filial = 1, .Entrada_Saida = "E", .Data = #2026-03-20 15:00:00#}}
         Dim Itens As New List(Of View_Movimento_Prod_Serv) From {
             New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 7, .Ordem_Cor = 1, .Quantidade = 10, .Estoque_Efetivado = 1},
             New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 7, .Ordem_Cor = 2, .Quantidade = 2, .Estoque_Efetivado = 1},

@@ -7,9 +7,9 @@ Public Class ProdServ_Estoque_Testes
     <Fact>
     Public Sub Estoque_soma_entradas_e_subtrai_saidas_efetivadas_da_filial()
         Dim Movimentos As New List(Of Movimento) From {
-            New Movimento With {.Ordem = 1, .Ordem_Filial = 1, .Tipo_Operacao = "E"},
-            New Movimento With {.Ordem = 2, .Ordem_Filial = 1, .Tipo_Operacao = "S"},
-            New Movimento With {.Ordem = 3, .Ordem_Filial = 2, .Tipo_Operacao = "E"}}
+            New Movimento With {.Ordem = 1, .Ordem_Filial = 1, .Entrada_Saida = "E"},
+            New Movimento With {.Ordem = 2, .Ordem_Filial = 1, .Entrada_Saida = "S"},
+            New Movimento With {.Ordem = 3, .Ordem_Filial = 2, .Entrada_Saida = "E"}}
         Dim Itens As New List(Of View_Movimento_Prod_Serv) From {
             New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 9, .Quantidade = 10, .Estoque_Efetivado = 1},
             New View_Movimento_Prod_Serv With {.Ordem_Movimento = 2, .Ordem_Prod_Serv = 9, .Quantidade = 3, .Estoque_Efetivado = 1},
@@ -26,8 +26,8 @@ Public Class ProdServ_Estoque_Testes
     <Fact>
     Public Sub Busca_sem_estoque_desmarcado_lista_so_produtos_com_saldo_na_filial()
         Dim Movimentos As New List(Of Movimento) From {
-            New Movimento With {.Ordem = 1, .Ordem_Filial = 1, .Tipo_Operacao = "E"},
-            New Movimento With {.Ordem = 2, .Ordem_Filial = 1, .Tipo_Operacao = "S"}}
+            New Movimento With {.Ordem = 1, .Ordem_Filial = 1, .Entrada_Saida = "E"},
+            New Movimento With {.Ordem = 2, .Ordem_Filial = 1, .Entrada_Saida = "S"}}
         Dim Itens As New List(Of View_Movimento_Prod_Serv) From {
             New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 1, .Quantidade = 2, .Estoque_Efetivado = 1},
             New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 2, .Quantidade = 2, .Estoque_Efetivado = 1},

@@ -18,10 +18,10 @@ Public Class Estoque_Vendas_Grade_Relatorio_Testes
     <Fact>
     Public Sub Estoque_E_Vendas_Do_Periodo_Por_Cor_E_Tamanho()
         Dim Movimentos As New List(Of Movimento) From {
-            New Movimento With {.Ordem = 1, .Ordem_Filial = 1, .Tipo_Operacao = "E", .Data = #2/1/2026#},
-            New Movimento With {.Ordem = 2, .Ordem_Filial = 1, .Tipo_Operacao = "S", .Data = #2/20/2026#},
-            New Movimento With {.Ordem = 3, .Ordem_Filial = 1, .Tipo_Operacao = "S", .Data = #3/10/2026#},
-            New Movimento With {.Ordem = 4, .Ordem_Filial = 2, .Tipo_Operacao = "E", .Data = #3/1/2026#}}
+            New Movimento With {.Ordem = 1, .Ordem_Filial = 1, .Entrada_Saida = "E", .Data = #2/1/2026#},
+            New Movimento With {.Ordem = 2, .Ordem_Filial = 1, .Entrada_Saida = "S", .Data = #2/20/2026#},
+            New Movimento With {.Ordem = 3, .Ordem_Filial = 1, .Entrada_Saida = "S", .Data = #3/10/2026#},
+            New Movimento With {.Ordem = 4, .Ordem_Filial = 2, .Entrada_Saida = "E", .Data = #3/1/2026#}}
         Dim Itens As New List(Of View_Movimento_Prod_Serv) From {
             New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 9, .Ordem_Cor = 1, .Ordem_Tamanho = 1, .Quantidade = 10, .Estoque_Efetivado = 1},
             New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 9, .Ordem_Cor = 1, .Ordem_Tamanho = 2, .Quantidade = 5, .Estoque_Efetivado = 1},

@@ -5,10 +5,10 @@ Imports Xunit
 Public Class Inventario_Relatorio_Testes
 
     Private ReadOnly Movimentos As New List(Of Movimento) From {
-        New Movimento With {.Ordem = 1, .Ordem_Filial = 1, .Tipo_Operacao = "E", .Data = #3/1/2026#},
-        New Movimento With {.Ordem = 2, .Ordem_Filial = 1, .Tipo_Operacao = "S", .Data = #3/10/2026#, .Data_Passou_Efetivacao_Estoque = #3/20/2026#},
-        New Movimento With {.Ordem = 3, .Ordem_Filial = 1, .Tipo_Operacao = "S", .Data = #4/5/2026#},
-        New Movimento With {.Ordem = 4, .Ordem_Filial = 2, .Tipo_Operacao = "E", .Data = #3/1/2026#}}
+        New Movimento With {.Ordem = 1, .Ordem_Filial = 1, .Entrada_Saida = "E", .Data = #3/1/2026#},
+        New Movimento With {.Ordem = 2, .Ordem_Filial = 1, .Entrada_Saida = "S", .Data = #3/10/2026#, .Data_Passou_Efetivacao_Estoque = #3/20/2026#},
+        New Movimento With {.Ordem = 3, .Ordem_Filial = 1, .Entrada_Saida = "S", .Data = #4/5/2026#},
+        New Movimento With {.Ordem = 4, .Ordem_Filial = 2, .Entrada_Saida = "E", .Data = #3/1/2026#}}
     Private ReadOnly Itens As New List(Of View_Movimento_Prod_Serv) From {
         New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 9, .Quantidade = 10, .Estoque_Efetivado = 1},
         New View_Movimento_Prod_Serv With {.Ordem_Movimento = 2, .Ordem_Prod_Serv = 9, .Quantidade = 3, .Estoque_Efetivado = 1},

@@ -7,9 +7,9 @@ Public Class Retorna_Estoque_Testes
     <Fact>
     Public Sub Estoque_da_grade_e_do_lote_conta_so_os_seus_itens_fora_o_movimento_desconsiderado()
         Dim Movimentos As New List(Of Movimento) From {
-            New Movimento With {.Ordem = 1, .Ordem_Filial = 1, .Tipo_Operacao = "E"},
-            New Movimento With {.Ordem = 2, .Ordem_Filial = 1, .Tipo_Operacao = "S"},
-            New Movimento With {.Ordem = 3, .Ordem_Filial = 1, .Tipo_Operacao = "S"}}
+            New Movimento With {.Ordem = 1, .Ordem_Filial = 1, .Entrada_Saida = "E"},
+            New Movimento With {.Ordem = 2, .Ordem_Filial = 1, .Entrada_Saida = "S"},
+            New Movimento With {.Ordem = 3, .Ordem_Filial = 1, .Entrada_Saida = "S"}}
         Dim Itens As New List(Of View_Movimento_Prod_Serv) From {
             New View_Movimento_Prod_Serv With {.Ordem = 10, .Ordem_Movimento = 1, .Ordem_Prod_Serv = 9, .Ordem_Cor = 1, .Ordem_Tamanho = 2, .Quantidade = 10, .Estoque_Efetivado = 1},
             New View_Movimento_Prod_Serv With {.Ordem = 11, .Ordem_Movimento = 1, .Ordem_Prod_Serv = 9, .Ordem_Cor = 5, .Ordem_Tamanho = 2, .Quantidade = 4, .Estoque_Efetivado = 1},

@@ -77,12 +77,24 @@ Public Class View_Movimento_Pesquisa
     End Property
 
     Private _Tipo_Operacao As String
+    ''' <summary>The kind of the movement's operation (its Operacoes.Tipo).</summary>
     Public Property Tipo_Operacao As String
         Get
             Return _Tipo_Operacao
         End Get
         Set(value As String)
             SetProperty(_Tipo_Operacao, value)
+        End Set
+    End Property
+
+    Private _Entrada_Saida As String
+    ''' <summary>Whether the movement is an entry ("E") or an exit ("S"), as its operation's Entrada_Saida.</summary>
+    Public Property Entrada_Saida As String
+        Get
+            Return _Entrada_Saida
+        End Get
+        Set(value As String)
+            SetProperty(_Entrada_Saida, value)
         End Set
     End Property
 

@@ -96,7 +96,7 @@ Public Class Classe_Calculo_Preco_Venda_Completo
             Dim Itens_Nota As New List(Of View_Movimento_Prod_Serv)
             Dim Ordens_Nota As New List(Of Integer)
             If Nota <> "" Then
-                Ordens_Nota = Contexto.Set(Of Movimento)().Where(Function(M) M.Tipo_Operacao = Entrada AndAlso M.Documento = Nota AndAlso M.Ordem_Filial = Ordem_Filial AndAlso
+                Ordens_Nota = Contexto.Set(Of Movimento)().Where(Function(M) M.Entrada_Saida = Entrada AndAlso M.Documento = Nota AndAlso M.Ordem_Filial = Ordem_Filial AndAlso
                                                                      (M.Apagado Is Nothing OrElse M.Apagado <> "S")).Select(Function(M) M.Ordem).ToList()
                 Itens_Nota = Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking().Where(Function(I) Ordens_Nota.Contains(I.Ordem_Movimento) AndAlso Not I.Linha_Excluida).ToList()
                 Dim Da_Nota = Itens_Nota.Where(Function(I) I.Ordem_Prod_Serv.HasValue).Select(Function(I) I.Ordem_Prod_Serv.Value).Distinct().ToList()
@@ -110,7 +110,7 @@ Public Class Classe_Calculo_Preco_Venda_Completo
             Dim Fornecedores = (From S In Contexto.Set(Of Prod_Serv_Fornecedores)() Join C In Contexto.Set(Of Cli_For)() On S.Ordem_Cli_For Equals C.Ordem
                                 Where Ordens.Contains(S.Ordem_Prod_Serv) Order By S.Ordem Select S.Ordem_Prod_Serv, C.Nome).ToList()
             Dim Ultimas_Entradas = (From I In Contexto.Set(Of View_Movimento_Prod_Serv)() Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
-                                    Where M.Tipo_Operacao = Entrada AndAlso M.Ordem_Filial = Ordem_Filial AndAlso Not I.Linha_Excluida AndAlso
+                                    Where M.Entrada_Saida = Entrada AndAlso M.Ordem_Filial = Ordem_Filial AndAlso Not I.Linha_Excluida AndAlso
                                           Ordens.Contains(I.Ordem_Prod_Serv.Value) AndAlso Not Ordens_Nota.Contains(M.Ordem)
                                     Select Ordem = I.Ordem_Prod_Serv.Value, M.Data).GroupBy(Function(X) X.Ordem).
                                     Select(Function(G) New With {.Ordem = G.Key, .Ultima = G.Max(Function(X) X.Data)}).ToList()

@@ -150,7 +150,7 @@ Public Class Classe_Cli_For_Informacoes
     Public ReadOnly Property Lista_Movimento_Sequencia As List(Of Movimento_Agrupado)
         Get
             Return Movimentos.Select(Function(M) New Movimento_Agrupado With {
-                .Grupo = If(M.Tipo_Operacao, "") & " " & M.Sequencia.ToString(),
+                .Grupo = If(M.Entrada_Saida, "") & " " & M.Sequencia.ToString(),
                 .Quantidade = Lista_Movimento_Sem_Agrupamento.Where(Function(I) I.Ordem_Movimento = M.Ordem).Count(),
                 .Total = M.Preco_Final_Somado}).ToList()
         End Get

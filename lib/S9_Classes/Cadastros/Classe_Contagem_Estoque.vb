@@ -315,7 +315,7 @@ Public Class Classe_Contagem_Estoque
                                     If Do_Tipo.Count = 0 Then Continue For
                                     Dim Operacao = If(Entrada, Tipos_Operacao.Entrada, Tipos_Operacao.Saida)
                                     Dim Movimento As New Movimento With {.Ordem_Filial = Contagem.Ordem_Filial, .Data = Date.Today, .Efetivado_Estoque = True,
-                                                                         .Tipo_Operacao = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Operacao)),
+                                                                         .Entrada_Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Operacao)),
                                                                          .Observacao = "Acerto da contagem de estoque " & Contagem.Numero & " - " & Contagem.Descricao}
                                     Contexto.Set(Of Movimento)().Add(Movimento)
                                     Contexto.SaveChanges()

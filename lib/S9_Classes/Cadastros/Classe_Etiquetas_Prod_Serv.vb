@@ -231,10 +231,10 @@ Public Class Classe_Etiquetas_Prod_Serv
                      Join M In Movimentos On I.Ordem_Movimento Equals M.Ordem
                      Join P In Produtos On I.Ordem_Prod_Serv Equals CType(P.Ordem, Integer?)
                      Where I.Estoque_Efetivado <> 0 AndAlso Not I.Linha_Excluida AndAlso M.Ordem_Filial = Ordem_Filial AndAlso
-                           (Not Periodo OrElse (M.Tipo_Operacao = Entrada AndAlso (Not Data_Inicial.HasValue OrElse M.Data >= Data_Inicial) AndAlso
+                           (Not Periodo OrElse (M.Entrada_Saida = Entrada AndAlso (Not Data_Inicial.HasValue OrElse M.Data >= Data_Inicial) AndAlso
                                                 (Not Depois_Fim.HasValue OrElse M.Data < Depois_Fim)))
                      Group By P.Ordem, P.Codigo, P.Nome, I.Ordem_Cor, I.Ordem_Tamanho
-                     Into Quantidade = Sum(If(M.Tipo_Operacao = Entrada, I.Quantidade, -I.Quantidade))
+                     Into Quantidade = Sum(If(M.Entrada_Saida = Entrada, I.Quantidade, -I.Quantidade))
                      Where Quantidade > 0
                      Order By Nome
         Return Saldos.ToList().Select(Function(S) New Etiquetas_Pendentes With {.Ordem_Prod_Serv = S.Ordem, .Prod_Serv_Codigo = S.Codigo, .Prod_Serv_Nome = S.Nome,

@@ -37,7 +37,7 @@ Public Class Classe_ProdServ_Detalhe_Estoque
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
             Dim Lista_Filiais = Contexto.Set(Of Filiais)().AsNoTracking().ToList()
             Dim Itens = Itens_Do_Produto(Contexto, Ordem_Prod_Serv, 0).Where(Function(I) I.Item.Estoque_Efetivado <> 0).ToList()
-            Linhas = Saldos(Itens.Select(Function(I) New Movimentacao With {.Ordem_Filial = I.Movimento.Ordem_Filial, .Entrada_Saida = I.Movimento.Tipo_Operacao,
+            Linhas = Saldos(Itens.Select(Function(I) New Movimentacao With {.Ordem_Filial = I.Movimento.Ordem_Filial, .Entrada_Saida = I.Movimento.Entrada_Saida,
                                                                              .Ordem_Cor = I.Item.Ordem_Cor, .Ordem_Tamanho = I.Item.Ordem_Tamanho, .Ordem_Edicao = I.Item.Ordem_Edicao,
                                                                              .Quantidade = I.Item.Quantidade}), Lista_Filiais.Select(Function(F) F.Ordem), Ordem_Prod_Serv, Casas_Decimais)
             For Each Item In Linhas
@@ -80,7 +80,7 @@ Public Class Classe_ProdServ_Detalhe_Estoque
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
             Controlador_Movimentos = Linhas_Movimento(Contexto, Itens_Do_Produto(Contexto, Ordem_Prod_Serv, Ordem_Filial).
                 Where(Function(I) I.Item.Estoque_Efetivado = 0 AndAlso I.Item.Ordem_Cor = Ordem_Cor AndAlso I.Item.Ordem_Tamanho = Ordem_Tamanho AndAlso I.Item.Ordem_Edicao = Ordem_Edicao AndAlso
-                                  If(Expedicao, I.Movimento.Tipo_Operacao = Saida, I.Tipo_Operacao = Operacao_Codigo)))
+                                  If(Expedicao, I.Movimento.Entrada_Saida = Saida, I.Tipo_Operacao = Operacao_Codigo)))
         End Using
     End Sub
 
@@ -103,7 +103,7 @@ Public Class Classe_ProdServ_Detalhe_Estoque
         Dim Consignado = CStr(If(Entrada, JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Entrada.Consignado), JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Saida.Consignado)))
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
             Lista_Consignacoes = Linhas_Movimento(Contexto, Itens_Do_Produto(Contexto, Ordem_Prod_Serv, Ordem_Filial).
-                Where(Function(I) I.Movimento.Tipo_Operacao = Lado AndAlso I.Tipo_Operacao = Consignado AndAlso I.Item.Ordem_Cor = Ordem_Cor AndAlso
+                Where(Function(I) I.Movimento.Entrada_Saida = Lado AndAlso I.Tipo_Operacao = Consignado AndAlso I.Item.Ordem_Cor = Ordem_Cor AndAlso
                                   I.Item.Ordem_Tamanho = Ordem_Tamanho AndAlso I.Item.Ordem_Edicao = Ordem_Edicao))
         End Using
     End Sub

@@ -175,7 +175,7 @@ Public Class Classe_ProdServ_Edicoes
             Dim Com_Estoque = Itens.Where(Function(E) E.Estoque_Inicial > 0).ToList()
             If Produto IsNot Nothing AndAlso Produto.Controla_Estoque AndAlso Com_Estoque.Count > 0 Then
                 Dim Movimento As New Movimento With {.Ordem_Filial = Ambiente.Filial_Atual.Instancia.Ordem, .Data = Date.Today, .Efetivado_Estoque = True,
-                                                     .Tipo_Operacao = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada)),
+                                                     .Entrada_Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada)),
                                                      .Observacao = "Estoque inicial das edições"}
                 Contexto.Set(Of Movimento)().Add(Movimento)
                 Contexto.SaveChanges()

@@ -161,7 +161,7 @@ Public Class Classe_ProdServ_Estoque_Inicial
         Await Task.Run(Sub()
                            Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
                                Dim Movimento As New Movimento With {.Ordem_Filial = Filial, .Data = Date.Today, .Efetivado_Estoque = True,
-                                                                    .Tipo_Operacao = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada)),
+                                                                    .Entrada_Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada)),
                                                                     .Observacao = "Estoque inicial"}
                                Contexto.Set(Of Movimento)().Add(Movimento)
                                Salvar(Contexto, False)

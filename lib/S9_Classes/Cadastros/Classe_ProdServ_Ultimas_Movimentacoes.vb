@@ -31,7 +31,7 @@ Public Class Classe_ProdServ_Ultimas_Movimentacoes
                       From O In Operacoes.DefaultIfEmpty()
                       Where I.Ordem_Prod_Serv = Produto AndAlso Not I.Linha_Excluida AndAlso I.Estoque_Efetivado <> 0 AndAlso M.Ordem_Filial = Filial
                       Select New sp_Prod_Serv_Ultimas_Movimentacoes_Result With {
-                          .Ordem = M.Ordem, .Data = M.Data, .Sequencia = M.Sequencia, .Entrada_Saida = M.Tipo_Operacao,
+                          .Ordem = M.Ordem, .Data = M.Data, .Sequencia = M.Sequencia, .Entrada_Saida = M.Entrada_Saida,
                           .Tipo_Operacao = If(O Is Nothing, "", O.Tipo), .Nome_Operacao = If(O Is Nothing, "", O.Nome),
                           .Ordem_Cor = I.Ordem_Cor, .Ordem_Tamanho = I.Ordem_Tamanho, .Qtde_Movimentada = I.Quantidade}).ToList()
         End Using

@@ -27,7 +27,7 @@ Public Class Classe_Financeiro_Conta_Caderno_v2
     Public ReadOnly Property Detalhe_Prod_Serv As New Detalhes_Sub_Tabela(Of Prod_Serv, View_Financeiro_Contas_Busca_Conta_Caderno)(Conexao_Atual, "Codigo", "Nome", "Ordem")
     ''' <summary>The exit movement typed by its sequence (Valor_Chave); Valor_Salvar is its Ordem.</summary>
     Public ReadOnly Property Detalhe_Movimento As New Detalhes_Sub_Tabela(Of Movimento, View_Financeiro_Contas_Busca_Conta_Caderno)(Conexao_Atual, "Sequencia", "Sequencia", "Ordem",
-                                                                                                                                Filtro:=Function(M) M.Tipo_Operacao = "S")
+                                                                                                                                Filtro:=Function(M) M.Entrada_Saida = "S")
 
     Public ReadOnly Property Filtro As New Classe_Financeiro_Conta_Caderno_Filtro_v2
 

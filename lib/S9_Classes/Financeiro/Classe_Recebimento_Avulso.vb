@@ -197,7 +197,7 @@ Public Class Classe_Recebimento_Avulso
         Dim Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Saida))
         Dim Filial = If(Ambiente.Filial_Atual.Instancia Is Nothing, 0, CInt(Ambiente.Filial_Atual.Instancia.Ordem))
         Dim Consulta = Contexto_Pesquisa.Set(Of View_Movimento_Pesquisa)().
-            Where(Function(M) M.Tipo_Operacao = Saida AndAlso M.Estoque_Efetivado AndAlso Not M.Financeiro_Efetivado AndAlso
+            Where(Function(M) M.Entrada_Saida = Saida AndAlso M.Estoque_Efetivado AndAlso Not M.Financeiro_Efetivado AndAlso
                               Not M.Desefetivado AndAlso (Filial = 0 OrElse M.Ordem_Filial = Filial))
         Select Case _Filtro
             Case Filtro.Sequencia

@@ -122,7 +122,7 @@ Public Class Classe_Entradas_Saidas_Relatorio
         Dim Naturezas As List(Of String) = Lista_Operacoes_Selecionadas.Select(Function(O) O.Nome).ToList()
         Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Consulta = Contexto.Set(Of Movimento)().AsNoTracking().
-                Where(Function(M) M.Tipo_Operacao = Tipo AndAlso M.Ordem_Filial = Ordem_Filial AndAlso M.Data >= Inicio AndAlso M.Data < Fim)
+                Where(Function(M) M.Entrada_Saida = Tipo AndAlso M.Ordem_Filial = Ordem_Filial AndAlso M.Data >= Inicio AndAlso M.Data < Fim)
             If Ordem_Cli_For <> 0 Then Consulta = Consulta.Where(Function(M) M.Ordem_Cli_For = Ordem_Cli_For)
             If Seq <> 0 Then Consulta = Consulta.Where(Function(M) M.Sequencia = Seq)
             If Naturezas.Count > 0 Then Consulta = Consulta.Where(Function(M) Naturezas.Contains(M.Natureza_Movimento))

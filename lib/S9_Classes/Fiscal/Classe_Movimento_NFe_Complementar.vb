@@ -80,7 +80,7 @@ Public Class Classe_Movimento_NFe_Complementar
             .Finalidade = Finalidade_Complementar
             .Ordem_Cli_For = Origem.Linha.Ordem_Cli_For
             .Ordem_Filial = Origem.Linha.Ordem_Filial
-            .Tipo_Operacao = Origem.Linha.Tipo_Operacao
+            .Entrada_Saida = Origem.Linha.Entrada_Saida
             .Modelo_Nota = Origem.Linha.Modelo_Nota
             .Natureza_Movimento = Origem.Linha.Natureza_Movimento
             .CRT = Origem.Linha.CRT

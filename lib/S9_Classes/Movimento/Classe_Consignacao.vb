@@ -227,8 +227,7 @@ Public Class Classe_Consignacao
     End Sub
 
     ''' <summary>
-    ''' The customer's movements with the kind of their operation (Operacoes.Tipo, through the movement's search row):
-    ''' the movement's own Tipo_Operacao holds only exit or entry.
+    ''' The customer's movements with the kind of their operation (Operacoes.Tipo, through the movement's search row).
     ''' </summary>
     Private Shared Function Movimentos_Consignacao(Contexto As S9DbContext, Cliente As Integer) As IQueryable(Of Movimento_Tipo_Consignacao)
         Return From M In Contexto.Set(Of Movimento)()

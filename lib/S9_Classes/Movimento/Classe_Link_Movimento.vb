@@ -62,7 +62,7 @@ Public Class Classe_Link_Movimento
             _Somente_Servicos = Itens.Count > 0 AndAlso Itens.All(Function(I) I.Tipo = Servico)
             Linha.Ordem_Comissionado = Itens.Select(Function(I) I.Ordem_Comissionado).FirstOrDefault(Function(C) C <> 0)
         End Using
-        Dim Entrada = Linha.Tipo_Operacao = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada))
+        Dim Entrada = Linha.Entrada_Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada))
         _Controlador_Formas_Recebimento_Pagamento = New Classe_Formas_Recebimento_Pagamento_v2(
             If(Entrada, Enumerador.Financeiro.Pagar_Receber.Pagar, Enumerador.Financeiro.Pagar_Receber.Receber),
             If(Entrada, Enumerador.Financeiro.Tela_De_Origem.Entradas, Enumerador.Financeiro.Tela_De_Origem.Movimento),

@@ -15,7 +15,7 @@ Public MustInherit Class Classe_Movimento
 
     Private _Tipo_Tela As S9_Ambiente.Enumerador.Movimento.Telas.Telas_Movimento
     Private _Movimento_Alterado As Boolean
-    Private _Controlador_Operacoes As Classe_Operacoes_Movimento
+    Private WithEvents _Controlador_Operacoes As Classe_Operacoes_Movimento
     Private _Configuracoes_Movimento As Classe_Configuracoes_Tela_Saida
     Private _Permissoes_Movimento As Classe_Movimento_Saidas_Permissoes_Func
     Private _Controlador_Filtros As Classe_Configuracoes_Filtros_Movimento
@@ -73,7 +73,7 @@ Public MustInherit Class Classe_Movimento
 
     Protected MustOverride Function Itens() As Classe_Movimento_Item
 
-    ''' <summary>The operation of the movement (Linha.Tipo_Operacao / the operation row).</summary>
+    ''' <summary>The operation of the movement (the operation row; its kind is Linha.Tipo_Operacao).</summary>
     Public Property Controlador_Operacoes As Classe_Operacoes_Movimento
         Get
             If _Controlador_Operacoes Is Nothing Then _Controlador_Operacoes = Criar_Controlador_Operacoes()
@@ -384,7 +384,7 @@ Public MustInherit Class Classe_Movimento
 
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
         Dim Tipo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Entrada_Saida_Enum))
-        Dim Consulta = Contexto_Pesquisa.Set(Of View_Movimento_Pesquisa)().Where(Function(M) M.Tipo_Operacao = Tipo)
+        Dim Consulta = Contexto_Pesquisa.Set(Of View_Movimento_Pesquisa)().Where(Function(M) M.Entrada_Saida = Tipo)
         Return Controlador_Filtros.Filtrar(Consulta, _Texto_Pesquisa).OrderByDescending(Function(M) M.Data).ThenByDescending(Function(M) M.Ordem_Movimento)
     End Function
 #End Region
@@ -533,12 +533,12 @@ Public MustInherit Class Classe_Movimento
         If Erro IsNot Nothing Then Throw Erro
     End Sub
 
-    ''' <summary>The kind of operation of the movement (Linha.Tipo_Operacao).</summary>
+    ''' <summary>Whether the movement is an entry or an exit (Linha.Entrada_Saida).</summary>
     Public ReadOnly Property Tipo_Operacao As Tipos_Operacao
         Get
-            If Linha Is Nothing OrElse String.IsNullOrEmpty(Linha.Tipo_Operacao) Then Return Entrada_Saida_Enum
+            If Linha Is Nothing OrElse String.IsNullOrEmpty(Linha.Entrada_Saida) Then Return Entrada_Saida_Enum
             For Each Valor As Tipos_Operacao In [Enum].GetValues(GetType(Tipos_Operacao))
-                If Equals(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Valor), Linha.Tipo_Operacao) Then Return Valor
+                If Equals(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Valor), Linha.Entrada_Saida) Then Return Valor
             Next
             Return Entrada_Saida_Enum
         End Get
@@ -677,7 +677,8 @@ Public MustInherit Class Classe_Movimento
         If Ambiente.Filial_Atual.Instancia IsNot Nothing Then Linha.Ordem_Filial = CInt(Ambiente.Filial_Atual.Instancia.Ordem)
         Linha.Data = Date.Today
         _Controlador_DAV = Nothing
-        Linha.Tipo_Operacao = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Entrada_Saida_Enum))
+        Linha.Entrada_Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Entrada_Saida_Enum))
+        If _Controlador_Operacoes IsNot Nothing AndAlso _Controlador_Operacoes.Linha IsNot Nothing Then Linha.Tipo_Operacao = _Controlador_Operacoes.Linha.Tipo
         Controlador_Itens.Controlador_Movimento = Me
         Controlador_Itens.Inicia_Lista_Editavel()
         Movimento_Alterado = False
@@ -903,6 +904,11 @@ Public MustInherit Class Classe_Movimento
     ''' </summary>
     Public Sub Troca_Operacao(Operacao As Operacoes)
         Troca_Operacao(Operacao.Ordem, Operacao.Nome)
+    End Sub
+
+    ''' <summary>The operation read into Controlador_Operacoes gives the movement its kind (Linha.Tipo_Operacao).</summary>
+    Private Sub Controlador_Operacoes_Alterado(sender As Object, e As ComponentModel.PropertyChangedEventArgs) Handles _Controlador_Operacoes.PropertyChanged
+        If e.PropertyName = "Linha" AndAlso Linha IsNot Nothing AndAlso _Controlador_Operacoes.Linha IsNot Nothing Then Linha.Tipo_Operacao = _Controlador_Operacoes.Linha.Tipo
     End Sub
 
     Private Sub Troca_Operacao(Ordem_Operacao As Integer, Nome_Operacao As String)
@@ -1442,7 +1448,7 @@ Public MustInherit Class Classe_Movimento
             If Linha Is Nothing Then Return False
             Dim Tipos = {JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Operacao_Saida.Venda_Consignado), JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Operacao_Saida.Devolucao_Consignado),
                          JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Operacao_Entrada.Compra_Consignado), JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Operacao_Entrada.Devolucao_Consignado)}
-            Return Tipos.Any(Function(T) Equals(T, Linha.Tipo_Operacao))
+            Return Tipos.Any(Function(T) Equals(CStr(T), Linha.Tipo_Operacao))
         End Get
     End Property
 

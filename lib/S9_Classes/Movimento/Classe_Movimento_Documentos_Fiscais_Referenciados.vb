@@ -140,7 +140,7 @@ Public Class Classe_Movimento_Documentos_Fiscais_Referenciados
                                           D.Chave_Acesso IsNot Nothing AndAlso D.Protocolo_Autorizacao IsNot Nothing AndAlso Not D.Documento_Cancelado).
                         OrderByDescending(Function(D) D.Ordem).FirstOrDefault()
         End Using
-        Preencher(Linha, Nota, Movimento.Tipo_Operacao)
+        Preencher(Linha, Nota, Movimento.Entrada_Saida)
     End Sub
 
     Public Shared Sub Preencher(D As View_Movimento_Documentos_Fiscais_Referenciados_V103, Nota As Movimento_Documentos_Fiscais, Tipo_Operacao As String)

@@ -165,7 +165,7 @@ Public Class Classe_Movimento_Prod_Serv_Fracionamento
 
     Private Shared Sub Lancar(Contexto As S9DbContext, Ordem_Filial As Integer, Ordem_Cli_For As Integer, Operacao As Tipos_Operacao, Observacao As String, Produto As Prod_Serv, Quantidade As Decimal)
         Dim Movimento As New Movimento With {.Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Ordem_Cli_For, .Data = Date.Today, .Efetivado_Estoque = True,
-                                             .Tipo_Operacao = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Operacao)), .Observacao = Observacao}
+                                             .Entrada_Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Operacao)), .Observacao = Observacao}
         Contexto.Set(Of Movimento)().Add(Movimento)
         Contexto.SaveChanges()
         Contexto.Set(Of View_Movimento_Prod_Serv)().Add(New View_Movimento_Prod_Serv With {

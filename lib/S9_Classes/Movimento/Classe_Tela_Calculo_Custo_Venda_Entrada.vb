@@ -137,7 +137,7 @@ Public Class Classe_Tela_Calculo_Custo_Venda_Entrada
                 Dim Preco = If(Precos.FirstOrDefault(Function(P) P.Ordem_Tabela_Preco = Ordem_Tabela), Precos.FirstOrDefault())
                 Dim Anteriores = (From I In Contexto.Set(Of View_Movimento_Prod_Serv)()
                                   Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
-                                  Where I.Ordem_Prod_Serv = Ordem_Prod_Serv AndAlso Not I.Linha_Excluida AndAlso M.Tipo_Operacao = Entrada AndAlso
+                                  Where I.Ordem_Prod_Serv = Ordem_Prod_Serv AndAlso Not I.Linha_Excluida AndAlso M.Entrada_Saida = Entrada AndAlso
                                         M.Ordem_Filial = Ordem_Filial AndAlso M.Ordem <> Ordem_Movimento AndAlso I.Quantidade <> 0
                                   Select I.Preco_Total_Com_Desconto / I.Quantidade).ToList()
                 Dim Item As New Item_Custo_Venda With {

@@ -35,7 +35,7 @@ Public Class Verificador_Saidas_Em_Aberto
         Dim Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Saida))
         Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             Return Contexto.Set(Of Movimento)().AsNoTracking().
-                Where(Function(M) M.Ordem_Filial = Ordem_Filial AndAlso M.Tipo_Operacao = Saida AndAlso
+                Where(Function(M) M.Ordem_Filial = Ordem_Filial AndAlso M.Entrada_Saida = Saida AndAlso
                                   (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
                                   (M.Efetivado_Financeiro Is Nothing OrElse M.Efetivado_Financeiro <> "True")).
                 OrderBy(Function(M) M.Sequencia).ToList()

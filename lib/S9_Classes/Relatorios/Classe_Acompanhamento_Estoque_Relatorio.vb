@@ -160,10 +160,10 @@ Public Class Classe_Acompanhamento_Estoque_Relatorio
                                        (Familia = 0 OrElse P.Ordem_Familia = Familia) AndAlso
                                        (P1 = 0 OrElse P.Ordem_Pesquisa1 = P1) AndAlso (P2 = 0 OrElse P.Ordem_Pesquisa2 = P2) AndAlso (P3 = 0 OrElse P.Ordem_Pesquisa3 = P3)
                                  Select P.Ordem, P.Codigo, P.Nome, P.Cod_Fornec1, P.Cod_Fornec2, P.Cod_Fornec3, P.Cod_Fornec4, P.Cod_Fornec5, P.Cod_Fornec6,
-                                        M.Data, M.Tipo_Operacao, Tipo_Da_Operacao = O.Tipo, I.Quantidade).ToList()
+                                        M.Data, M.Entrada_Saida, Tipo_Da_Operacao = O.Tipo, I.Quantidade).ToList()
                     Lista = Acompanhamento(Lidos.Where(Function(L) L.Data.HasValue).Select(
                         Function(L) (L.Ordem, Classe_Pedido_Fornecedor_Relatorio.Codigo_Impresso(L.Codigo, {L.Cod_Fornec1, L.Cod_Fornec2, L.Cod_Fornec3, L.Cod_Fornec4, L.Cod_Fornec5, L.Cod_Fornec6}, Numero),
-                                     L.Nome, L.Data.Value, L.Tipo_Operacao, L.Tipo_Da_Operacao, L.Quantidade)), Tipo, Inicio, Fim, Limite, Ordem_Lista)
+                                     L.Nome, L.Data.Value, L.Entrada_Saida, L.Tipo_Da_Operacao, L.Quantidade)), Tipo, Inicio, Fim, Limite, Ordem_Lista)
                 End Using
             End Sub)
     End Function

@@ -114,7 +114,7 @@ Public Class Classe_Cadastros_Geral_Relatorio
                 Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
                 Group Join F In Contexto.Set(Of Cli_For)() On M.Ordem_Cli_For Equals F.Ordem Into Clientes = Group
                 From F In Clientes.DefaultIfEmpty()
-                Where M.Tipo_Operacao = Saida AndAlso Codigos.Contains(O.Tipo) AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso Not V.Desefetivado AndAlso
+                Where M.Entrada_Saida = Saida AndAlso Codigos.Contains(O.Tipo) AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso Not V.Desefetivado AndAlso
                       (Not Com_Observacao OrElse (M.Observacao IsNot Nothing AndAlso M.Observacao <> "")) AndAlso (Not Nao_Vendidas OrElse Not V.Estoque_Efetivado)
                 Select New Linha_Cadastro_Geral With {.Codigo = M.Sequencia.ToString(), .Nome = F.Nome, .Descricao = If(Com_Observacao, M.Observacao, O.Nome),
                                                      .Data = M.Data, .Valor = M.Preco_Final_Somado}).ToList()

@@ -219,10 +219,10 @@ Public Class Classe_Consignacoes_Relatorios
                                    (Classe = 0 OrElse P.Ordem_Classe = Classe) AndAlso (Subclasse = 0 OrElse P.Ordem_Subclasse = Subclasse) AndAlso
                                    (Grupo = 0 OrElse P.Ordem_Grupo = Grupo) AndAlso (Familia = 0 OrElse P.Ordem_Familia = Familia) AndAlso
                                    (P1 = 0 OrElse P.Ordem_Pesquisa1 = P1) AndAlso (P2 = 0 OrElse P.Ordem_Pesquisa2 = P2) AndAlso (P3 = 0 OrElse P.Ordem_Pesquisa3 = P3)
-                             Select M.Ordem_Cli_For, Codigo_Cli_For = C.Codigo, Nome_Cli_For = C.Nome, M.Sequencia, M.Data, M.Data_Acerto_Emprestimo, M.Tipo_Operacao,
+                             Select M.Ordem_Cli_For, Codigo_Cli_For = C.Codigo, Nome_Cli_For = C.Nome, M.Sequencia, M.Data, M.Data_Acerto_Emprestimo, M.Entrada_Saida,
                                     Tipo_Da_Operacao = O.Tipo, Ordem_Prod_Serv = P.Ordem, I.Ordem_Cor, I.Ordem_Tamanho, I.Ordem_Edicao, I.Codigo, I.Nome,
                                     I.Nome_Cor, I.Nome_Tamanho, I.Nome_Edicao, I.Quantidade, I.Preco_Unitario).ToList()
-                Dim Movimentos = Lidos.Select(Function(L) (L:=L, Tipo:=Tipo_Movimento(Lado, L.Tipo_Operacao, L.Tipo_Da_Operacao))).ToList()
+                Dim Movimentos = Lidos.Select(Function(L) (L:=L, Tipo:=Tipo_Movimento(Lado, L.Entrada_Saida, L.Tipo_Da_Operacao))).ToList()
                 Dim Consignados = Movimentos.Where(Function(X) X.Tipo = Tipos_Movimento_Consignacao.Consignacao).Select(
                     Function(X) New Linha_Consignacao_Relatorio With {
                         .Ordem_Cli_For = X.L.Ordem_Cli_For, .Ordem_Prod_Serv = X.L.Ordem_Prod_Serv, .Ordem_Cor = X.L.Ordem_Cor, .Ordem_Tamanho = X.L.Ordem_Tamanho,

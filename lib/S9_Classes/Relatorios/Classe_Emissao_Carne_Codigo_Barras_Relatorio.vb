@@ -121,7 +121,7 @@ Public Class Classe_Emissao_Carne_Codigo_Barras_Relatorio
             Dim Numero = If(String.IsNullOrWhiteSpace(Sequencia), 0, CInt(Sequencia))
 
             Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
-                Dim Vendas = Contexto.Set(Of Movimento)().AsNoTracking().Where(Function(M) M.Tipo_Operacao = Saida AndAlso M.Ordem_Financeiro <> 0)
+                Dim Vendas = Contexto.Set(Of Movimento)().AsNoTracking().Where(Function(M) M.Entrada_Saida = Saida AndAlso M.Ordem_Financeiro <> 0)
                 Dim Contas = Contexto.Set(Of Financeiro_Contas)().AsNoTracking().
                     Where(Function(C) C.Pagar_Receber = Receber AndAlso C.Situacao = Aberto AndAlso Carnes.Contains(C.Tipo) AndAlso
                                       (Filial = 0 OrElse C.Ordem_Filial = Filial) AndAlso (Cliente = 0 OrElse C.Ordem_Cli_For = Cliente) AndAlso

@@ -41,7 +41,7 @@ Public Class Classe_Emissao_Carne_Codigo_Barras_Saidas_Relatorio
             Dim Carnes = {Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Carne), Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Carnê)}
             Dim Sequencia = _Sequencia, Filial = _Ordem_Filial
             Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
-                Dim Venda = Contexto.Set(Of Movimento)().AsNoTracking().FirstOrDefault(Function(M) M.Sequencia = Sequencia AndAlso M.Ordem_Filial = Filial AndAlso M.Tipo_Operacao = Saida)
+                Dim Venda = Contexto.Set(Of Movimento)().AsNoTracking().FirstOrDefault(Function(M) M.Sequencia = Sequencia AndAlso M.Ordem_Filial = Filial AndAlso M.Entrada_Saida = Saida)
                 Dim Ordem_Pai = If(Venda Is Nothing, -1, Venda.Ordem_Financeiro)
                 Lista = Montar_Linhas(Contexto.Set(Of Financeiro_Contas)().AsNoTracking().
                                       Where(Function(C) Ordem_Pai > 0 AndAlso C.Ordem_Pai = Ordem_Pai AndAlso C.Pagar_Receber = Receber AndAlso Carnes.Contains(C.Tipo)).ToList(),

@@ -87,7 +87,7 @@ Public Class Classe_Estoque_Analitico_Relatorio
                          Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
                          Where I.Estoque_Efetivado <> 0 AndAlso Not I.Linha_Excluida AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
                                M.Ordem_Filial = Filial AndAlso M.Data < Fim AndAlso (Produto = 0 OrElse I.Ordem_Prod_Serv = Produto)
-                         Group By Ordem_Prod_Serv = I.Ordem_Prod_Serv, Mes = If(M.Data < Inicio, 0, M.Data.Value.Month), E_Entrada = (M.Tipo_Operacao = Entrada)
+                         Group By Ordem_Prod_Serv = I.Ordem_Prod_Serv, Mes = If(M.Data < Inicio, 0, M.Data.Value.Month), E_Entrada = (M.Entrada_Saida = Entrada)
                          Into Quantidade = Sum(I.Quantidade)).ToList()
             Dim Ordens = Somas.Select(Function(S) S.Ordem_Prod_Serv).Distinct().ToList()
             Dim Nomes = Contexto.Set(Of Prod_Serv)().AsNoTracking().Where(Function(P) Ordens.Contains(P.Ordem)).

@@ -52,7 +52,7 @@ Public Class Classe_Estoque_Serie_Relatorio
                               Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
                               Where I.Estoque_Efetivado <> 0 AndAlso Not I.Linha_Excluida AndAlso (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso
                                     (Produto = 0 OrElse S.Ordem_Prod_Serv = Produto)
-                              Select S.Ordem_Prod_Serv_Serie, S.Ordem_Prod_Serv, S.Serie, Entra = (M.Tipo_Operacao = Entrada)).ToList()
+                              Select S.Ordem_Prod_Serv_Serie, S.Ordem_Prod_Serv, S.Serie, Entra = (M.Entrada_Saida = Entrada)).ToList()
             Dim Em_Estoque_Agora = New HashSet(Of Integer)(Em_Estoque(Movimentos.Select(Function(M) Tuple.Create(M.Ordem_Prod_Serv_Serie, M.Entra))))
             Dim Series = Movimentos.Where(Function(M) Em_Estoque_Agora.Contains(M.Ordem_Prod_Serv_Serie)).
                 GroupBy(Function(M) M.Ordem_Prod_Serv_Serie).Select(Function(G) G.First()).ToList()

@@ -116,10 +116,10 @@ Public Class Classe_Estoque_Vendas_Relatorio
                           Where Not I.Linha_Excluida AndAlso M.Ordem_Filial = Filial AndAlso I.Ordem_Prod_Serv.HasValue AndAlso
                                 Ordens_Cores.Contains(I.Ordem_Cor) AndAlso Ordens_Tamanhos.Contains(I.Ordem_Tamanho)
                           Select Produto = I.Ordem_Prod_Serv.Value, I.Ordem_Cor, I.Ordem_Tamanho, I.Quantidade, I.Estoque_Efetivado,
-                                 M.Tipo_Operacao, M.Apagado, M.Data).ToList()
+                                 M.Entrada_Saida, M.Apagado, M.Data).ToList()
         Dim Estoque = Do_Periodo.Where(Function(X) X.Estoque_Efetivado <> 0).
-            ToLookup(Function(X) Tuple.Create(X.Produto, X.Ordem_Cor, X.Ordem_Tamanho), Function(X) If(X.Tipo_Operacao = Entrada, X.Quantidade, -X.Quantidade))
-        Dim Vendas = Do_Periodo.Where(Function(X) X.Tipo_Operacao = Saida AndAlso (X.Apagado Is Nothing OrElse X.Apagado <> "S") AndAlso X.Data >= Inicio AndAlso X.Data < Fim).
+            ToLookup(Function(X) Tuple.Create(X.Produto, X.Ordem_Cor, X.Ordem_Tamanho), Function(X) If(X.Entrada_Saida = Entrada, X.Quantidade, -X.Quantidade))
+        Dim Vendas = Do_Periodo.Where(Function(X) X.Entrada_Saida = Saida AndAlso (X.Apagado Is Nothing OrElse X.Apagado <> "S") AndAlso X.Data >= Inicio AndAlso X.Data < Fim).
             ToLookup(Function(X) Tuple.Create(X.Produto, X.Ordem_Cor, X.Ordem_Tamanho), Function(X) X.Quantidade)
 
         Dim Tabela As New DataTable("Estoque_Vendas_Grade")

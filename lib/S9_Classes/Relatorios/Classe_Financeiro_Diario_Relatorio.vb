@@ -268,8 +268,8 @@ Public Class Classe_Financeiro_Diario_Relatorio
                          Where M.Ordem_Filial = Filial AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
                                (Com_Anterior OrElse M.Data >= Inicio) AndAlso M.Data < Fim AndAlso Codigos.Contains(O.Tipo) AndAlso
                                (Not Pendencias OrElse Not V.Financeiro_Efetivado)
-                         Select M.Data, M.Tipo_Operacao, O.Tipo, M.Preco_Final_Somado).ToList()
-            Lista = Totalizar(Lidos.Where(Function(L) L.Data.HasValue).Select(Function(L) (L.Data.Value, L.Tipo_Operacao, L.Tipo, L.Preco_Final_Somado)))
+                         Select M.Data, M.Entrada_Saida, O.Tipo, M.Preco_Final_Somado).ToList()
+            Lista = Totalizar(Lidos.Where(Function(L) L.Data.HasValue).Select(Function(L) (L.Data.Value, L.Entrada_Saida, L.Tipo, L.Preco_Final_Somado)))
         End Using
         RaiseEvent Terminou_Pesquisar()
     End Sub

@@ -142,7 +142,7 @@ Public Class Classe_Inventario_Relatorio
                 Join M In Movimentos On I.Ordem_Movimento Equals M.Ordem
                 Where I.Estoque_Efetivado <> 0 AndAlso Not I.Linha_Excluida AndAlso M.Ordem_Filial = Filial AndAlso I.Ordem_Prod_Serv.HasValue AndAlso
                       (Not Retroativo OrElse If(Pela_Efetivacao AndAlso M.Data_Passou_Efetivacao_Estoque.HasValue, M.Data_Passou_Efetivacao_Estoque, M.Data) < Limite)
-                Group If(M.Tipo_Operacao = Entrada, I.Quantidade, -I.Quantidade) By Produto = I.Ordem_Prod_Serv.Value Into Saldo = Sum()).
+                Group If(M.Entrada_Saida = Entrada, I.Quantidade, -I.Quantidade) By Produto = I.Ordem_Prod_Serv.Value Into Saldo = Sum()).
                 ToDictionary(Function(S) S.Produto, Function(S) S.Saldo)
     End Function
 
@@ -226,7 +226,7 @@ Public Class Classe_Inventario_Relatorio
                         Dim Retroativo = Ate.HasValue, Limite = If(Ate, Date.Today).Date.AddDays(1)
                         Compras = (From I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking()
                                    Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
-                                   Where M.Tipo_Operacao = Entrada AndAlso M.Ordem_Filial = Filial AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
+                                   Where M.Entrada_Saida = Entrada AndAlso M.Ordem_Filial = Filial AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
                                          Not I.Linha_Excluida AndAlso I.Ordem_Prod_Serv.HasValue AndAlso (Not Retroativo OrElse M.Data < Limite)
                                    Select New Linha_Ultima_Compra With {.Ordem_Prod_Serv = I.Ordem_Prod_Serv.Value, .Produto = I.Nome, .Data = M.Data,
                                                                         .Sequencia = M.Sequencia, .Quantidade = I.Quantidade, .Preco_Unitario = I.Preco_Unitario}).ToList()

@@ -56,9 +56,9 @@ Public Class Classe_Movimentacao_Lote_Relatorio
                          From C In Pessoas.DefaultIfEmpty()
                          Where L.Ordem_Prod_Serv = Produto AndAlso L.Ordem_Prod_Serv_Lote = Lote AndAlso L.Estoque_Efetivado <> 0 AndAlso
                                (M.Apagado Is Nothing OrElse M.Apagado <> "S")
-                         Select New With {M.Data, M.Sequencia, M.Tipo_Operacao, .Nome = If(C Is Nothing, "", C.Nome), L.Quantidade_Itens}).ToList()
+                         Select New With {M.Data, M.Sequencia, M.Entrada_Saida, .Nome = If(C Is Nothing, "", C.Nome), L.Quantidade_Itens}).ToList()
             Lista = Com_Saldo(Lidos.Select(Function(L) New Linha_Movimentacao_Lote With {.Data = L.Data, .Sequencia = L.Sequencia, .Cli_For = L.Nome,
-                                                                                          .Tipo = If(L.Tipo_Operacao = Entrada, "Entrada", "Saída"),
+                                                                                          .Tipo = If(L.Entrada_Saida = Entrada, "Entrada", "Saída"),
                                                                                           .Quantidade = L.Quantidade_Itens}))
         End Using
         RaiseEvent Pesquisa_Concluida(Me, New Pesquisa_ConcluidaEventArgs(Lista.Count, Lista, Nothing))

@@ -399,7 +399,7 @@ Public Class Classe_Movimentacao_Por_Operacao_Relatorio
                                        (Subclasse = 0 OrElse P.Ordem_Subclasse = Subclasse) AndAlso (Grupo = 0 OrElse P.Ordem_Grupo = Grupo) AndAlso
                                        (Familia = 0 OrElse P.Ordem_Familia = Familia) AndAlso
                                        (P1 = 0 OrElse P.Ordem_Pesquisa1 = P1) AndAlso (P2 = 0 OrElse P.Ordem_Pesquisa2 = P2) AndAlso (P3 = 0 OrElse P.Ordem_Pesquisa3 = P3)
-                                 Select New Linha_Movimentacao_Por_Operacao With {.Operacao = O.Nome, .Tipo = O.Tipo, .Tipo_Operacao = M.Tipo_Operacao, .Data = M.Data,
+                                 Select New Linha_Movimentacao_Por_Operacao With {.Operacao = O.Nome, .Tipo = O.Tipo, .Tipo_Operacao = M.Entrada_Saida, .Data = M.Data,
                                                                                   .Sequencia = M.Sequencia, .Cli_For = If(C Is Nothing, "", C.Nome), .Codigo = P.Codigo,
                                                                                   .Produto = P.Nome, .Quantidade = I.Quantidade, .Valor = I.Preco_Total_Com_Desconto}).ToList()
                     Lista = Escolher(Itens)

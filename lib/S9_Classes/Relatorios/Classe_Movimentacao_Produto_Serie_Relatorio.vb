@@ -54,9 +54,9 @@ Public Class Classe_Movimentacao_Produto_Serie_Relatorio
                          From C In Pessoas.DefaultIfEmpty()
                          Where S.Ordem_Prod_Serv = Produto AndAlso (Da_Serie = "" OrElse S.Serie = Da_Serie) AndAlso (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso
                                (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso M.Data >= Inicio AndAlso M.Data < Fim
-                         Select New With {S.Serie, M.Data, M.Tipo_Operacao, M.Sequencia, .Nome = If(C Is Nothing, "", C.Nome)}).ToList()
+                         Select New With {S.Serie, M.Data, M.Entrada_Saida, M.Sequencia, .Nome = If(C Is Nothing, "", C.Nome)}).ToList()
             Linhas = Lidas.Select(Function(L) New Linha_Movimentacao_Serie With {.Serie = L.Serie, .Data = L.Data, .Sequencia = L.Sequencia, .Cli_For = L.Nome,
-                                                                                .Tipo = If(L.Tipo_Operacao = Entrada, "Entrada", "Saída")}).
+                                                                                .Tipo = If(L.Entrada_Saida = Entrada, "Entrada", "Saída")}).
                 OrderBy(Function(L) L.Serie).ThenBy(Function(L) L.Data).ToList()
         End Using
         RaiseEvent Terminou_Pesquisa()

@@ -144,7 +144,7 @@ Public Class Classe_Movimentacao_Produtos_Relatorio
                              Select I, M
 
             Saldo_Anterior = If((From D In Do_Produto Where D.M.Data < Inicio
-                                 Select CType(If(D.M.Tipo_Operacao = Entrada, D.I.Quantidade, -D.I.Quantidade), Decimal?)).Sum(), 0D)
+                                 Select CType(If(D.M.Entrada_Saida = Entrada, D.I.Quantidade, -D.I.Quantidade), Decimal?)).Sum(), 0D)
 
             Dim Lidos = (From D In Do_Produto
                          Group Join C In Contexto.Set(Of Cli_For)() On D.M.Ordem_Cli_For Equals C.Ordem Into Pessoas = Group
@@ -154,15 +154,15 @@ Public Class Classe_Movimentacao_Produtos_Relatorio
                          Group Join O In Contexto.Set(Of Operacoes)() On P.Ordem_Operacao Equals O.Ordem Into Ops = Group
                          From O In Ops.DefaultIfEmpty()
                          Where D.M.Data >= Inicio AndAlso D.M.Data < Fim
-                         Select New With {D.M.Data, D.M.Sequencia, D.M.Tipo_Operacao, D.M.Ordem_Cli_For, .Nome = If(C Is Nothing, "", C.Nome),
+                         Select New With {D.M.Data, D.M.Sequencia, D.M.Entrada_Saida, D.M.Ordem_Cli_For, .Nome = If(C Is Nothing, "", C.Nome),
                                           .Ordem_Operacao = If(O Is Nothing, 0, O.Ordem), .Operacao = If(O Is Nothing, "", O.Nome),
                                           D.I.Quantidade, D.I.Preco_Unitario, D.I.Preco_Total_Com_Desconto}).ToList()
 
             Dim Todos = Com_Saldo(Lidos.Select(Function(L) New Linha_Movimentacao_Produto With {
                                       .Data = L.Data, .Sequencia = L.Sequencia, .Cli_For = L.Nome, .Ordem_Cli_For = L.Ordem_Cli_For,
                                       .Operacao = L.Operacao, .Ordem_Operacao = L.Ordem_Operacao,
-                                      .Tipo = If(L.Tipo_Operacao = Entrada, "Entrada", "Saída"),
-                                      .Entrada = If(L.Tipo_Operacao = Entrada, L.Quantidade, 0D), .Saida = If(L.Tipo_Operacao = Entrada, 0D, L.Quantidade),
+                                      .Tipo = If(L.Entrada_Saida = Entrada, "Entrada", "Saída"),
+                                      .Entrada = If(L.Entrada_Saida = Entrada, L.Quantidade, 0D), .Saida = If(L.Entrada_Saida = Entrada, 0D, L.Quantidade),
                                       .Quantidade = L.Quantidade, .Preco_Unitario = L.Preco_Unitario, .Preco_Total = L.Preco_Total_Com_Desconto}), Saldo_Anterior)
             Lista = Escolher(Todos, Cliente, Operacao, Tipo_Relatorio.Value)
         End Using

@@ -183,14 +183,14 @@ Public Class Classe_Produtos_Comprar_Relatorio
                                 Where Not I.Linha_Excluida AndAlso M.Ordem_Filial = Filial AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso Ordens.Contains(I.Ordem_Prod_Serv)
                                 Select I, M
                     Dim Estoques = (From X In Itens Where X.I.Estoque_Efetivado <> 0
-                                    Group By X.I.Ordem_Prod_Serv Into Estoque = Sum(If(X.M.Tipo_Operacao = Entrada, X.I.Quantidade, -X.I.Quantidade))).
+                                    Group By X.I.Ordem_Prod_Serv Into Estoque = Sum(If(X.M.Entrada_Saida = Entrada, X.I.Quantidade, -X.I.Quantidade))).
                                    ToDictionary(Function(E) E.Ordem_Prod_Serv.Value, Function(E) E.Estoque)
                     Dim Pedidos As New Dictionary(Of Integer, Decimal)
                     If Com_Pedidos Then
                         Pedidos = (From X In Itens
                                    Join V In Contexto.Set(Of View_Movimento_Pesquisa)() On V.Ordem_Movimento Equals X.M.Ordem
                                    Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
-                                   Where X.M.Tipo_Operacao = Entrada AndAlso Tipos_Pedido.Contains(O.Tipo) AndAlso Not V.Estoque_Efetivado AndAlso Not V.Desefetivado AndAlso
+                                   Where X.M.Entrada_Saida = Entrada AndAlso Tipos_Pedido.Contains(O.Tipo) AndAlso Not V.Estoque_Efetivado AndAlso Not V.Desefetivado AndAlso
                                          X.M.Data >= Pedidos_De AndAlso X.M.Data < Pedidos_Fim
                                    Group By X.I.Ordem_Prod_Serv Into Saldo = Sum(X.I.Saldo)).
                                   ToDictionary(Function(P) P.Ordem_Prod_Serv.Value, Function(P) P.Saldo)
@@ -199,7 +199,7 @@ Public Class Classe_Produtos_Comprar_Relatorio
                                     (From X In Itens
                                      Join V In Contexto.Set(Of View_Movimento_Pesquisa)() On V.Ordem_Movimento Equals X.M.Ordem
                                      Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
-                                     Where X.M.Tipo_Operacao = Saida AndAlso Tipos_Venda.Contains(O.Tipo) AndAlso X.I.Estoque_Efetivado <> 0 AndAlso
+                                     Where X.M.Entrada_Saida = Saida AndAlso Tipos_Venda.Contains(O.Tipo) AndAlso X.I.Estoque_Efetivado <> 0 AndAlso
                                            X.M.Data >= Vendas_De AndAlso X.M.Data < Vendas_Fim
                                      Select X.I.Ordem_Prod_Serv, X.M.Data, X.I.Quantidade).ToList().ToLookup(Function(V) V.Ordem_Prod_Serv.Value))
                     Dim Fornecedores As ILookup(Of Integer, String) = Nothing

@@ -444,20 +444,20 @@ Public Class Classe_Produtos_Sem_Movimentacao_Relatorio
                                 Join V In Contexto.Set(Of View_Movimento_Pesquisa)() On V.Ordem_Movimento Equals M.Ordem
                                 Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
                                 Where Not I.Linha_Excluida AndAlso M.Ordem_Filial = Filial AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso I.Ordem_Prod_Serv.HasValue
-                                Select I.Ordem_Prod_Serv, I.Quantidade, I.Estoque_Efetivado, M.Tipo_Operacao, M.Data, O.Tipo
+                                Select I.Ordem_Prod_Serv, I.Quantidade, I.Estoque_Efetivado, M.Entrada_Saida, M.Data, O.Tipo
                     Dim Movimentados = New HashSet(Of Integer)(
                         (From X In Itens
                          Where X.Data >= Inicio AndAlso X.Data < Fim AndAlso
                                (Todas OrElse
-                                (X.Tipo_Operacao = Saida AndAlso (Saidas.Contains(X.Tipo) OrElse (Outros_Saida AndAlso Not Listados_Saida.Contains(X.Tipo)))) OrElse
-                                (X.Tipo_Operacao = Entrada AndAlso (Entradas.Contains(X.Tipo) OrElse (Outros_Entrada AndAlso Not Listados_Entrada.Contains(X.Tipo)))))
+                                (X.Entrada_Saida = Saida AndAlso (Saidas.Contains(X.Tipo) OrElse (Outros_Saida AndAlso Not Listados_Saida.Contains(X.Tipo)))) OrElse
+                                (X.Entrada_Saida = Entrada AndAlso (Entradas.Contains(X.Tipo) OrElse (Outros_Entrada AndAlso Not Listados_Entrada.Contains(X.Tipo)))))
                          Select X.Ordem_Prod_Serv.Value).Distinct().ToList())
                     Dim Estoques = (From X In Itens Where X.Estoque_Efetivado <> 0
-                                    Group By X.Ordem_Prod_Serv Into Estoque = Sum(If(X.Tipo_Operacao = Entrada, X.Quantidade, -X.Quantidade))).
+                                    Group By X.Ordem_Prod_Serv Into Estoque = Sum(If(X.Entrada_Saida = Entrada, X.Quantidade, -X.Quantidade))).
                                    ToDictionary(Function(E) E.Ordem_Prod_Serv.Value, Function(E) E.Estoque)
-                    Dim Ultimas_Vendas = (From X In Itens Where X.Tipo_Operacao = Saida AndAlso Vendas.Contains(X.Tipo)
+                    Dim Ultimas_Vendas = (From X In Itens Where X.Entrada_Saida = Saida AndAlso Vendas.Contains(X.Tipo)
                                           Group By X.Ordem_Prod_Serv Into Data = Max(X.Data)).ToDictionary(Function(U) U.Ordem_Prod_Serv.Value, Function(U) U.Data)
-                    Dim Ultimas_Compras = (From X In Itens Where X.Tipo_Operacao = Entrada AndAlso Compras.Contains(X.Tipo)
+                    Dim Ultimas_Compras = (From X In Itens Where X.Entrada_Saida = Entrada AndAlso Compras.Contains(X.Tipo)
                                            Group By X.Ordem_Prod_Serv Into Data = Max(X.Data)).ToDictionary(Function(U) U.Ordem_Prod_Serv.Value, Function(U) U.Data)
                     Lista = Sem_Movimentacao(Produtos.Select(Function(P) New Linha_Produto_Sem_Movimentacao With {
                                                  .Ordem_Prod_Serv = P.Ordem, .Codigo = P.Codigo, .Produto = P.Nome, .Data_Cadastro = P.Data_Cadastro,

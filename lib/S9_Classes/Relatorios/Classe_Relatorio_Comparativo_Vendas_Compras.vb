@@ -56,8 +56,8 @@ Public Class Classe_Relatorio_Comparativo_Vendas_Compras
                 Order By Year, Month
                 Select New Item_Relatorio_Comparativo_Vendas_Compras With {
                     .Ano = Year, .Mes = Month,
-                    .Valor_Entrada = Do_Mes.Where(Function(X) X.Tipo_Operacao = Codigo_Entrada).Sum(Function(X) X.Preco_Final_Somado),
-                    .Valor_Saida = Do_Mes.Where(Function(X) X.Tipo_Operacao = Codigo_Saida).Sum(Function(X) X.Preco_Final_Somado)}).ToList()
+                    .Valor_Entrada = Do_Mes.Where(Function(X) X.Entrada_Saida = Codigo_Entrada).Sum(Function(X) X.Preco_Final_Somado),
+                    .Valor_Saida = Do_Mes.Where(Function(X) X.Entrada_Saida = Codigo_Saida).Sum(Function(X) X.Preco_Final_Somado)}).ToList()
     End Function
 
     ''' <summary>Reads the eight months of the branch; Pesquisa_Concluida follows (with the error, if any). Branch and a valid month required.</summary>
@@ -73,7 +73,7 @@ Public Class Classe_Relatorio_Comparativo_Vendas_Compras
             Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
                 Dim Movimentos = Contexto.Set(Of Movimento)().AsNoTracking().
                     Where(Function(M) M.Ordem_Filial = Filial AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
-                                      (M.Tipo_Operacao = Entrada OrElse M.Tipo_Operacao = Saida) AndAlso M.Data >= Inicio AndAlso M.Data < Fim).ToList()
+                                      (M.Entrada_Saida = Entrada OrElse M.Entrada_Saida = Saida) AndAlso M.Data >= Inicio AndAlso M.Data < Fim).ToList()
                 Lista = Totalizar(Movimentos, Entrada, Saida)
             End Using
         Catch ex As Exception

@@ -32,7 +32,7 @@ Public Class Classe_Trocas_Relatorios
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
             Linhas = (From M In Contexto.Set(Of View_Movimento_Pesquisa)().AsNoTracking()
                       Join I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking() On I.Ordem_Movimento Equals M.Ordem_Movimento
-                      Where M.Tipo_Operacao = Entrada AndAlso M.Tipo = Devolucao AndAlso Not M.Desefetivado AndAlso Not I.Linha_Excluida AndAlso
+                      Where M.Entrada_Saida = Entrada AndAlso M.Tipo = Devolucao AndAlso Not M.Desefetivado AndAlso Not I.Linha_Excluida AndAlso
                             M.Ordem_Filial = Filial AndAlso (Cliente = 0 OrElse M.Ordem_Cli_For = Cliente) AndAlso M.Data >= De AndAlso M.Data < Ate
                       Order By M.Data, M.Sequencia, I.Numero_Linha
                       Select New Linha_Troca_Relatorio With {.Data = M.Data, .Sequencia = M.Sequencia, .Cliente = M.Codigo & " - " & M.Nome, .Codigo = I.Codigo,
