@@ -1,11 +1,13 @@
 Imports JaltaRio_Funcoes
 Imports S9_Ambiente.Enumerador
+Imports S9_Ambiente.Enumerador.Movimento.Configuracao.Saida
 Imports S9_Classe_Dados
 Imports Xunit
 
 ''' <summary>
-''' The operations register keeps one code per moment of effecting stock and money (its Avançado tab); the
-''' movement screens compare it under other names of the same moment.
+''' The operations register keeps one code per moment of effecting stock and money (its Avançado tab), the exit
+''' settings one per moment of the shortcut screen; the movement screens compare them under other names of the
+''' same moment.
 ''' </summary>
 Public Class Operacoes_Momentos_Testes
 
@@ -28,6 +30,10 @@ Public Class Operacoes_Momentos_Testes
         Assert.False(Operacao.Momento_Efetiva_Estoque = Ex_Enumeradores.Ler_Codigo(Operacao_Momento_Efetiva_Estoque.NA_ENTREGA))
         Assert.False(Operacao.Momento_Efetiva_Estoque = Ex_Enumeradores.Ler_Codigo(Operacao_Momento_Efetiva_Estoque.Manual))
 
+        ' The shortcut screen: the sale screen and the market layout read the same two moments by other names.
+        Assert.Equal(Ex_Enumeradores.Ler_Codigo(Momento_Exibir_Tela_Atalho.Exibir_Apos_Efetivar_Financeiro), Ex_Enumeradores.Ler_Codigo(Momento_Exibir_Tela_Atalho.Sem_Exibir))
+        Assert.Equal(Ex_Enumeradores.Ler_Codigo(Momento_Exibir_Tela_Atalho.Gravar), Ex_Enumeradores.Ler_Codigo(Momento_Exibir_Tela_Atalho.Exibir_Apos_Receber))
+        Assert.NotEqual(Ex_Enumeradores.Ler_Codigo(Momento_Exibir_Tela_Atalho.Gravar), Ex_Enumeradores.Ler_Codigo(Momento_Exibir_Tela_Atalho.Nunca))
     End Sub
 
 End Class
