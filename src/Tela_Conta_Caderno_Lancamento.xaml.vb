@@ -28,7 +28,7 @@ Public Class Tela_Conta_Caderno_Lancamento
 #Region " PROPRIEDADES DE INSTANCIA PRIVADAS "
 
     Private WithEvents _DChecker As S9_DirtyChecker.DirtyChecker
-    Private WithEvents _Controlador As Classe_Financeiro_Conta_Caderno_v2
+    Private WithEvents _Controlador As New Classe_Financeiro_Conta_Caderno_v2
     Private WithEvents _Pesquisa_Cliente As Tela_Busca_Simples(Of S9DbContext, Cli_For, Cli_For, Classe_Cli_For, Tela_Cli_For)
     Private WithEvents _Pesquisa_Produto As Tela_Busca_Simples(Of S9DbContext, Prod_Serv, Prod_Serv_Busca, Classe_ProdServ, Tela_ProdServ)
     Private WithEvents _Pesquisa_Vendedor As Tela_Busca_Simples(Of S9DbContext, Funcionarios, Funcionarios, Classe_Funcionarios, Tela_Funcionarios)
@@ -182,6 +182,7 @@ Public Class Tela_Conta_Caderno_Lancamento
 
         Me.MoveFocus(New System.Windows.Input.TraversalRequest(FocusNavigationDirection.Next))
         Me.Controlador.Nova_Linha()
+        _DChecker.Start()
     End Sub
 
     Private Sub Tela_Lancamento_Conta_Caderno_SizeChanged(sender As Object, e As SizeChangedEventArgs) Handles Me.SizeChanged
@@ -284,7 +285,7 @@ Public Class Tela_Conta_Caderno_Lancamento
                                 ". Data: " & Format(Me.Controlador.Linha.Data_Emissao, "dd/MM/yyyy") &
                                 ". Valor: " & Format(Me.Controlador.Linha.Valor_Base, "###,###,##0.00")
 
-            Classe_Telas.Escreve_Log(Descricao_Log, Acao)
+            Me.Grava_Log(Descricao_Log, Acao)
 
             ' Se for inserção geramos o recibo
             If Acao = Tipo_Log.Gravacao Then
@@ -523,7 +524,7 @@ Public Class Tela_Conta_Caderno_Lancamento
         If _Pesquisa_Cliente Is Nothing Then
             _Pesquisa_Cliente = New Tela_Busca_Simples(Of S9DbContext, Cli_For, Cli_For, Classe_Cli_For, Tela_Cli_For)(
             "Clientes - Busca", {"Busca_Simples_CliFor", "Busca_Media_CliFor", "Busca_Completa_CliFor"}, "Estilo_Expander_Busca_Financeiro", "Estilo_Borda_Externa_Financeiro", "Nome",
-            Primeira_Coluna_Ordenada:="Nome") With {.Pode_Abrir_Tela_Ao_Copiar = False, .Pode_Alterar_Tamanho_Tela_Busca = True, .Pode_Alterar_Layout = True,
+            ) With {
                             .Controlador = New Classe_Cli_For(FoiCriadoPelaClasseBase:=False, StartandoAutomatico:=True)}
             AddHandler _Pesquisa_Cliente.Alterou_Template,
                 Sub(send As Object, Nome_Template As String)
@@ -568,7 +569,7 @@ Public Class Tela_Conta_Caderno_Lancamento
             _Pesquisa_Produto = New Tela_Busca_Simples(Of S9DbContext, Prod_Serv, Prod_Serv_Busca, Classe_ProdServ, Tela_ProdServ) _
                 ("Produtos e Serviços - Busca", {"Busca_Simples_ProdServ", "Busca_Media_ProdServ", "Busca_Completa_ProdServ"}, "Estilo_Expander_Busca_Financeiro", "Estilo_Borda_Externa_Financeiro", "Nome", New Tela_ProdServ_Busca_Filtro,
                  New UC_ProdServ_Filtro_Texto_Adicional,
-            Primeira_Coluna_Ordenada:="Nome") With {.Pode_Abrir_Tela_Ao_Copiar = False, .Pode_Alterar_Tamanho_Tela_Busca = True, .Pode_Alterar_Layout = True}
+            )
 
             AddHandler _Pesquisa_Produto.Alterou_Template,
               Sub(send As Object, Nome_Template As String)
@@ -576,7 +577,7 @@ Public Class Tela_Conta_Caderno_Lancamento
               End Sub
         End If
 
-        _Pesquisa_Produto.Abrir_Selecao(Me.Tela_Raiz, Me.Tela_Em_Si, Me.Produto_Nome_Busca, Me.Produto_Busca.Text, Margem:=New Thickness(5, 5, 5, 5))
+        _Pesquisa_Produto.Abrir_Selecao(Me.Tela_Raiz, Me.Tela_Em_Si, Me.Produto_Nome_Busca, Me.Produto_Busca.Text, Padding_Raiz:=New Thickness(5, 5, 5, 5))
     End Sub
 
     Private Sub _Pesquisa_Prod_Serv_Terminou_Pesquisa(Cancelado As Boolean, Entidade_Selecionada As Linha_Pesquisa_Avancada_Prod_Serv) Handles _Pesquisa_Prod_Serv.Terminou_Pesquisa
@@ -701,7 +702,7 @@ Public Class Tela_Conta_Caderno_Lancamento
             _Pesquisa_Vendedor = New Tela_Busca_Simples(Of S9DbContext, Funcionarios, Funcionarios, Classe_Funcionarios, Tela_Funcionarios)(
             "Vendedores - Busca", {"Busca_Simples_Funcionarios", "Busca_Media_Funcionarios", "Busca_Completa_Funcionarios"}, "Estilo_Expander_Busca_Financeiro", "Estilo_Borda_Externa_Financeiro", "Nome",
             New Tela_Funcionarios_Busca_Filtro,
-            Primeira_Coluna_Ordenada:="Nome") With {.Pode_Abrir_Tela_Ao_Copiar = False, .Pode_Alterar_Tamanho_Tela_Busca = True, .Pode_Alterar_Layout = True,
+            ) With {
                             .Controlador = New Classe_Funcionarios(FoiCriadoPelaClasseBase:=False, StartandoAutomatico:=True)}
 
             ' The filter is cleared, then limited to active employees flagged as sellers. The same
@@ -741,7 +742,7 @@ Public Class Tela_Conta_Caderno_Lancamento
             _Pesquisa_Vendedor2 = New Tela_Busca_Simples(Of S9DbContext, Funcionarios, Funcionarios, Classe_Funcionarios, Tela_Funcionarios)(
             "Vendedores - Busca", {"Busca_Simples_Funcionarios", "Busca_Media_Funcionarios", "Busca_Completa_Funcionarios"}, "Estilo_Expander_Busca_Financeiro", "Estilo_Borda_Externa_Financeiro", "Nome",
             New Tela_Funcionarios_Busca_Filtro,
-            Primeira_Coluna_Ordenada:="Nome") With {.Pode_Abrir_Tela_Ao_Copiar = False, .Pode_Alterar_Tamanho_Tela_Busca = True, .Pode_Alterar_Layout = True,
+            ) With {
                             .Controlador = New Classe_Funcionarios(FoiCriadoPelaClasseBase:=False, StartandoAutomatico:=True)}
 
             With _Pesquisa_Vendedor2.Controlador.Controlador_Filtro
@@ -796,6 +797,10 @@ Public Class Tela_Conta_Caderno_Lancamento
         Me._Tela_Busca = New Tela_Conta_Caderno_Lancamento_Buscas(Me)
 
         Me.InitializeComponent()
+        Me.DataContext = Me.Controlador
+        Me._Tela_Busca.DataContext = Me.Controlador.Filtro
+        _DChecker = New S9_DirtyChecker.DirtyChecker With {.Container = Me.Grid_Conteudo}
+        S9_DirtyChecker.DirtyChecker.SetEnabled(Me.Grid_Busca_Geral, False)
 
 
     End Sub

@@ -172,6 +172,20 @@ Public Class Detalhes_Sub_Tabela(Of T As Class, TAlvo)
         Valor_Chave = Valor
     End Sub
 
+    ''' <summary>
+    ''' Makes the row whose key (Campo_Salvar) is Valor the chosen one, as a selection in the search does; with no such row
+    ''' the values are cleared.
+    ''' </summary>
+    Public Sub Selecao_Concluida(Valor As Object)
+        Dim Linha = Buscar(Campo_Salvar, Valor)
+        If Linha Is Nothing Then
+            Valor_Salvar = Nothing
+            Exit Sub
+        End If
+        Escolher(Linha)
+        Avisar_Selecao()
+    End Sub
+
     Private Shared Function E_Tambem(A As Linq.Expressions.Expression(Of Func(Of T, Boolean)), B As Linq.Expressions.Expression(Of Func(Of T, Boolean))) As Linq.Expressions.Expression(Of Func(Of T, Boolean))
         If A Is Nothing Then Return B
         If B Is Nothing Then Return A

@@ -29,4 +29,19 @@ Public Class Conta_Caderno_Testes
         Assert.Equal("Qtde.", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Classe_Financeiro_Conta_Caderno_v2.Preencher_Linha(Linha, 1, 7, 0, 0, 0, Nothing, 9, 0, 0, "1234", Nothing)).Nome_Campo)
     End Sub
 
+    <Fact>
+    Public Sub Lancamento_Lido_Da_Busca_E_Regravado_Sobre_Si_E_O_Recibo_E_Do_Seu_Cliente_E_Valor()
+        Dim Controlador As New Classe_Financeiro_Conta_Caderno_v2()
+        Controlador.Linha = New View_Financeiro_Contas_Busca_Conta_Caderno With {.Ordem = 5, .Ordem_Cli_For = 7, .Descricao = "Pão", .Data_Emissao = New Date(2026, 6, 1), .Valor_Base = 12.5D}
+        Assert.False(Controlador.Linha_Nova)
+
+        Dim Recibo = Controlador.Controlador_Recibo
+        Assert.Equal(7, Recibo.Linha.Ordem_Cli_For)
+        Assert.Equal(12.5D, Recibo.Linha.Valor)
+        Assert.Equal("Pão - R$ 12,50", Recibo.Linha.Linha_Obs_1)
+
+        Controlador.Linha = New View_Financeiro_Contas_Busca_Conta_Caderno
+        Assert.True(Controlador.Linha_Nova)
+    End Sub
+
 End Class

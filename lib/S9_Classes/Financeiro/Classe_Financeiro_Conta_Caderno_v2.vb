@@ -29,6 +29,13 @@ Public Class Classe_Financeiro_Conta_Caderno_v2
     Public ReadOnly Property Detalhe_Movimento As New Detalhes_Sub_Tabela(Of Movimento, View_Financeiro_Contas_Busca_Conta_Caderno)(Conexao_Atual, "Sequencia", "Sequencia", "Ordem",
                                                                                                                                 Filtro:=Function(M) M.Tipo_Operacao = "S")
 
+    ''' <summary>The exit movement the entry came from, as the screen opened from a sale names it (Detalhe_Movimento).</summary>
+    Public ReadOnly Property Detalhe_Movimento_Gerado As Detalhes_Sub_Tabela(Of Movimento, View_Financeiro_Contas_Busca_Conta_Caderno)
+        Get
+            Return Detalhe_Movimento
+        End Get
+    End Property
+
     Public ReadOnly Property Filtro As New Classe_Financeiro_Conta_Caderno_Filtro_v2
 
     Public Property Codigo_Prod_Serv As String
@@ -53,6 +60,8 @@ Public Class Classe_Financeiro_Conta_Caderno_v2
         Set(value As View_Financeiro_Contas_Busca_Conta_Caderno)
             MyBase.Linha = value
             If value Is Nothing Then Exit Property
+            ' An entry read from the search is written back over itself; only one never written (Ordem 0) is inserted.
+            Linha_Nova = (value.Ordem = 0)
             Detalhe_Filial.Valor_Salvar = value.Ordem_Filial
             Detalhe_Cli_For.Valor_Salvar = value.Ordem_Cli_For
             Detalhe_Vendedor.Valor_Salvar = value.Ordem_Vendedor1
@@ -131,6 +140,19 @@ Public Class Classe_Financeiro_Conta_Caderno_v2
                         Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Movimento), CStr(Detalhe_Movimento.Valor_Chave), Ordem_Prod_Serv, Ordem_Cor, Ordem_Tamanho, Codigo_Prod_Serv, Saida_Ou_Entrada)
         MyBase.Gravar_Linha()
     End Sub
+
+    ''' <summary>
+    ''' The receipt of the entry written: a new receipt (not yet written) from its customer, of its value, with one line giving
+    ''' its description and value (Classe_Financeiro_Recibos.Gerar).
+    ''' </summary>
+    Public ReadOnly Property Controlador_Recibo As Classe_Financeiro_Recibos
+        Get
+            Dim Recibo As New Classe_Financeiro_Recibos(Tela_De_Origem.Conta_Caderno, False)
+            Recibo.Gerar({New Financeiro_Contas With {.Ordem = Linha.Ordem, .Ordem_Cli_For = Linha.Ordem_Cli_For, .Descricao = Linha.Descricao, .Valor_Total = Linha.Valor_Base}})
+            Recibo.Linha.Nome_Cli_For = CStr(Detalhe_Cli_For.Valor_Detalhe)
+            Return Recibo
+        End Get
+    End Property
 
     ''' <summary>What the entries leave open: the purchases' value less what is paid, less the returns' open value.</summary>
     Public Shared Function Saldo(Lancamentos As IEnumerable(Of View_Financeiro_Contas_Busca_Conta_Caderno)) As Decimal

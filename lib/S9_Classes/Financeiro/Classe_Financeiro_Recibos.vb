@@ -21,7 +21,7 @@ Public Class Classe_Financeiro_Recibos
 
     Public ReadOnly Property Tela_Origem As Tela_De_Origem
     Public ReadOnly Property Tipo_Empresa_Fornecedor As Boolean
-    Public ReadOnly Property Permite_Alterar_Recebemos_De As Boolean
+    Public Property Permite_Alterar_Recebemos_De As Boolean
     Public ReadOnly Property Tela_Principal_Acoplavel As Boolean
     Public ReadOnly Property Editavel As Boolean
     Public ReadOnly Property Avulso As Boolean
