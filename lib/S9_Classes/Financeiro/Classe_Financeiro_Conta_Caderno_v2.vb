@@ -154,6 +154,13 @@ Public Class Classe_Financeiro_Conta_Caderno_v2
         End Get
     End Property
 
+    ''' <summary>Deletes the entry, which stays the current line (the screen logs it, then starts a new one).</summary>
+    Public Overrides Sub Apagar_Linha()
+        Dim Apagada = Linha
+        MyBase.Apagar_Linha()
+        MyBase.Linha = Apagada
+    End Sub
+
     ''' <summary>What the entries leave open: the purchases' value less what is paid, less the returns' open value.</summary>
     Public Shared Function Saldo(Lancamentos As IEnumerable(Of View_Financeiro_Contas_Busca_Conta_Caderno)) As Decimal
         Return Lancamentos.Sum(Function(L) If(L.Tipo_Operacao = "E", -1D, 1D) * (L.Valor_Base - L.Valor_Pago))
