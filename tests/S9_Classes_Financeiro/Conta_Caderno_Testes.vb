@@ -44,4 +44,15 @@ Public Class Conta_Caderno_Testes
         Assert.True(Controlador.Linha_Nova)
     End Sub
 
+    <Fact>
+    Public Sub Busca_Do_Lancamento_Traz_Os_Do_Cliente_Escolhido_Os_Mais_Recentes_Primeiro()
+        Dim Filtro As New Classe_Financeiro_Conta_Caderno_Filtro_v2 With {.Ordenar_Data_Decrescente = True}
+        Filtro.Detalhe_Cli_For.Desabilita_Buscas = True
+        Filtro.Detalhe_Cli_For.Valor_Salvar = 7
+        Dim Lancamentos = {New View_Financeiro_Contas_Busca_Conta_Caderno With {.Ordem = 1, .Ordem_Filial = 1, .Ordem_Cli_For = 7, .Data_Emissao = New Date(2026, 5, 1)},
+                           New View_Financeiro_Contas_Busca_Conta_Caderno With {.Ordem = 2, .Ordem_Filial = 2, .Ordem_Cli_For = 7, .Data_Emissao = New Date(2026, 6, 1)},
+                           New View_Financeiro_Contas_Busca_Conta_Caderno With {.Ordem = 3, .Ordem_Filial = 1, .Ordem_Cli_For = 8, .Data_Emissao = New Date(2026, 7, 1)}}
+        Assert.Equal({2, 1}, Filtro.Filtrar(Lancamentos.AsQueryable()).Select(Function(L) L.Ordem).ToArray())
+    End Sub
+
 End Class
