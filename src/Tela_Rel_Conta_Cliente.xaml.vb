@@ -295,7 +295,7 @@ Public Class Tela_Rel_Conta_Cliente
                                     Me._Pesquisa_Cliente.Abrir_Selecao(Me.Tela_Raiz, Me.Tela_Em_Si, Me.Text_Classe_Cliente,
                                                                      Text_Cliente.Text, New Thickness(10, 50, 10, 50),
                                                                      Me.Text_Cliente, False, True, True, True, True)
-                                    Me._Pesquisa_Cliente.Exibir(Tempo)
+                                    JaltaRio_Funcoes.Extensoes_Opacidade.Exibir(Me._Pesquisa_Cliente, Tempo)
                                     .Width = _Pesquisa_Cliente.MinWidth
                                     If TypeOf .Janela_Responsavel Is JaltaRioControls.JaltaRioJanela_Host Then
                                         .Janela_Responsavel.Height = _Pesquisa_Cliente.MinHeight
@@ -408,7 +408,7 @@ Public Class Tela_Rel_Conta_Cliente
                                    Me._Pesquisa_Funcionarios1.Abrir_Selecao(Me.Tela_Raiz, Me.Tela_Em_Si, Me.Text_Vendedor2,
                                                                            Text_Vendedor1.Text, New Thickness(10, 50, 10, 10),
                                                                            Me.Text_Vendedor1, False, True, True, True, True)
-                                   Me._Pesquisa_Funcionarios1.Exibir(Tempo)
+                                   JaltaRio_Funcoes.Extensoes_Opacidade.Exibir(Me._Pesquisa_Funcionarios1, Tempo)
                                    Me.Width = Me._Pesquisa_Funcionarios1.MinWidth
                                    If TypeOf Me.Janela_Responsavel Is JaltaRioControls.JaltaRioJanela_Host Then
                                        Me.Janela_Responsavel.Height = _Pesquisa_Funcionarios1.MinHeight
@@ -471,7 +471,7 @@ Public Class Tela_Rel_Conta_Cliente
                                    Me._Pesquisa_Funcionarios2.Abrir_Selecao(Me.Tela_Raiz, Me.Tela_Em_Si, Me.Dtp_Inicial,
                                                                           Text_Vendedor2.Text, New Thickness(10, 50, 10, 10),
                                                                           Me.Text_Vendedor2, False, True, True, True, True)
-                                   Me._Pesquisa_Funcionarios2.Exibir(Tempo)
+                                   JaltaRio_Funcoes.Extensoes_Opacidade.Exibir(Me._Pesquisa_Funcionarios2, Tempo)
                                    Me.Width = Me._Pesquisa_Funcionarios2.MinWidth
 
                                    If TypeOf Me.Janela_Responsavel Is JaltaRioControls.JaltaRioJanela_Host Then

@@ -279,6 +279,18 @@ Public Module Modulo_Animacoes
                       CInt(Inteiro(CInt(Tempo), Duracao)), CInt(Atraso), Primeira(Callback, Terminou, Tamanho_Final_CallBack), Liberar_Altura_Largura OrElse _redimensionar)
     End Sub
 
+    ''' <summary>Animar_Altura from the current height to Altura_Final, as the report screens call it.</summary>
+    Public Sub Animar_Altura(Elemento As FrameworkElement, Altura_Final As Double, Tempo As Double, Atraso As Double,
+                             Callback As Opacidade_CallBack, Optional Liberar_Altura_Largura As Boolean = False)
+        Animar_Altura(Elemento, Nothing, Altura_Final, Nothing, Tempo, Atraso, Callback, Liberar_Altura_Largura)
+    End Sub
+
+    ''' <summary>Animar_Largura from the current width to Largura_Final, as the report screens call it.</summary>
+    Public Sub Animar_Largura(Elemento As FrameworkElement, Largura_Final As Double, Tempo As Double, Atraso As Double,
+                              Callback As Opacidade_CallBack, Optional Liberar_Altura_Largura As Boolean = False)
+        Animar_Largura(Elemento, Nothing, Largura_Final, Nothing, Tempo, Atraso, Callback, Liberar_Altura_Largura)
+    End Sub
+
     ' The panels of a screen also animate as extensions (Grid_Lista.Animar_Altura(...)). They are declared for the panel
     ' types only: an extension on every element would capture the unqualified calls made inside a screen.
 
