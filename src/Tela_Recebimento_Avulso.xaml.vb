@@ -170,7 +170,7 @@ Public Class Tela_Recebimento_Avulso
     End Sub
     Private Async Function Exibir_Parcelas() As Task
         With _Tela_Recebimento.Controlador
-            Await Visualizar_Conta(Controlador.Controlador_Movimento, .Lista_Informacoes_Contas.Select(Function(x) x.Ordem_Conta_Financeiro).ToList, .Lista_Informacoes_Contas.Select(Function(x) x.Sequencia_Conta_Financeiro).ToList, .Lista_Informacoes_Contas.Select(Function(x) x.QTDE_Parc).ToList, .Lista_Informacoes_Contas.Select(Function(x) x.Sub_Seq).ToList, Tela_Raiz, Tela_Em_Si, Centraliza_Conta_Financeiro_Cliente, .Sequencia_Movimento_Primario, 1)
+            Await Visualizar_Conta(Controlador.Controlador_Movimento, .Lista_Informacoes_Contas.Select(Function(x) x.Ordem_Conta).ToList, .Lista_Informacoes_Contas.Select(Function(x) x.Sequencia_Conta_Financeiro).ToList, .Lista_Informacoes_Contas.Select(Function(x) x.QTDE_Parc).ToList, .Lista_Informacoes_Contas.Select(Function(x) x.Sub_Seq).ToList, Tela_Raiz, Tela_Em_Si, Centraliza_Conta_Financeiro_Cliente, .Sequencia_Movimento_Primario, 1)
         End With
     End Function
     Private Async Function Exibir_Recibo() As Task
@@ -182,7 +182,7 @@ Public Class Tela_Recebimento_Avulso
 
         ' Entries without a primary movement are skipped, because the array holds non-null Integer
         ' values only.
-        Dim Ordens_Movimentos_Entrada As Integer() = (.Lista_Informacoes_Contas.Where(Function(x) x.Ordem_Mov_Prim IsNot Nothing).Select(Function(x) x.Ordem_Mov_Prim)).ToArray()
+        Dim Ordens_Movimentos_Entrada As Integer() = (.Lista_Informacoes_Contas.Where(Function(x) x.Ordem_Mov_Prim IsNot Nothing).Select(Function(x) x.Ordem_Mov_Prim.Value)).ToArray()
 
             Await Visualizar_Notas(Controlador.Controlador_Movimento, Ordens_Movimentos_Entrada, Tela_Raiz, Tela_Em_Si, Centraliza_Nota)
 

@@ -684,6 +684,53 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
         Envia_Propriedade_Alterada("")
         Return True
     End Function
+
+    ''' <summary>
+    ''' Receives the settlement confirmed for the movement it was opened for (Linha.Ordem_Movimento, else the exit of
+    ''' the branch of Sequencia_Movimento_Primario still waiting for its payment): writes it as that movement's
+    ''' settlement, marks the movement's financial part effected and releases it from the cashier who held it; each
+    ''' account then records the movement and its place among the accounts received.
+    ''' </summary>
+    Public Sub Receber_Parcela()
+        Dim Filial = If(Ambiente.Filial_Atual.Instancia Is Nothing, 0, CInt(Ambiente.Filial_Atual.Instancia.Ordem))
+        If _Linha.Ordem_Movimento = 0 AndAlso Sequencia_Movimento_Primario <> 0 Then
+            Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+                _Linha.Ordem_Movimento = Movimento_Primario(Contexto.Set(Of View_Movimento_Pesquisa)().AsNoTracking(), Sequencia_Movimento_Primario, Filial)
+            End Using
+        End If
+        Gravar_Linha()
+        Dim Ordem_Movimento = _Linha.Ordem_Movimento
+        If Ordem_Movimento <> 0 Then
+            Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+                Dim Recebido = Contexto.Set(Of Movimento)().FirstOrDefault(Function(M) M.Ordem = Ordem_Movimento)
+                If Recebido IsNot Nothing Then
+                    Recebido.Efetivado_Financeiro = True.ToString()
+                    Recebido.Ordem_Funcionario_Checkout = 0
+                    Contexto.SaveChanges()
+                End If
+            End Using
+        End If
+        Identificar_Contas_Recebidas(If(Ordem_Movimento = 0, CType(Nothing, Integer?), Ordem_Movimento))
+    End Sub
+
+    ''' <summary>The exit of the branch with the sequence given whose stock is effected and payment is not (0 when none).</summary>
+    Public Shared Function Movimento_Primario(Movimentos As IQueryable(Of View_Movimento_Pesquisa), Sequencia As Integer, Filial As Integer) As Integer
+        Dim Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Saida))
+        Return Movimentos.Where(Function(M) M.Tipo_Operacao = Saida AndAlso M.Sequencia = Sequencia AndAlso M.Estoque_Efetivado AndAlso
+                                            Not M.Financeiro_Efetivado AndAlso Not M.Desefetivado AndAlso (Filial = 0 OrElse M.Ordem_Filial = Filial)).
+            Select(Function(M) M.Ordem_Movimento).FirstOrDefault()
+    End Function
+
+    ''' <summary>Each account received records the movement it came from (with its sequence) and its place among the accounts.</summary>
+    Public Sub Identificar_Contas_Recebidas(Ordem_Movimento As Integer?)
+        Dim Contas = If(_Lista_Informacoes_Contas, New ObservableCollection(Of Informacoes_Contas_Recebimento_Pagamento)).ToList()
+        For I = 0 To Contas.Count - 1
+            Contas(I).Ordem_Mov_Prim = Ordem_Movimento
+            Contas(I).Sequencia_Conta_Financeiro = Sequencia_Movimento_Primario
+            Contas(I).QTDE_Parc = Contas.Count
+            Contas(I).Sub_Seq = I + 1
+        Next
+    End Sub
 #End Region
 
 #Region "Verificações do movimento"

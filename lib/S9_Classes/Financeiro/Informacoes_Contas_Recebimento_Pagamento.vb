@@ -19,6 +19,15 @@ Public Class Informacoes_Contas_Recebimento_Pagamento
     Public Property Valor_Ajuste As Decimal
     ''' <summary>What was paid of this account.</summary>
     Public Property Valor_Recebido As Decimal
+    ''' <summary>The movement the account comes from, once received (Receber_Parcela); Nothing for an account of no movement.</summary>
+    Public Property Ordem_Mov_Prim As Integer?
+    ''' <summary>The sequence of that movement.</summary>
+    Public Property Sequencia_Conta_Financeiro As Integer
+    ''' <summary>How many accounts the receipt settled, and this one's place among them (parcel Sub_Seq of QTDE_Parc).</summary>
+    Public Property QTDE_Parc As Integer
+    Public Property Sub_Seq As Integer
+    ''' <summary>The receipt (Recibos) issued for the account, 0 while none.</summary>
+    Public Property Ordem_Recibo As Integer
 
     ''' <summary>What the account comes to: its value less the withheld taxes, with its share of the charges.</summary>
     Public ReadOnly Property Valor_Devido As Decimal
