@@ -631,7 +631,7 @@ Public Class Tela_Informacoes
             ' sheet is written only after that.
             If Not IsNothing(Me._UC_Informacoes_Creditos) Then
 
-                Me._UC_Informacoes_Creditos.Credito_Empresa.Prepara_Dados_Exportacao(document, Me.Controlador.Lista, "Crédito")
+                Me._UC_Informacoes_Creditos.Credito_Empresa.Prepara_Dados_Exportacao(document, Me.Controlador.Classe_Credito_Lancamento.Lista, "Crédito")
 
             End If
 

@@ -61,7 +61,7 @@ Public Class UC_Informacoes_OS
 
     Private Sub Filial_Busca_Clicou_Lupa(sender As Object, e As Clicou_LupaEventArgs) Handles Filial_Busca.Clicou_Lupa
 
-        Tela_Pai.Controlador.Detalhe_Filial_Pagar.Selecionar(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Filiais - Busca", Filial_Busca,
+        Tela_Pai.Controlador.Detalhe_Filial_Movimento.Selecionar(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Filiais - Busca", Filial_Busca,
                 Nothing, Filial_Busca.Text, Nothing, Nothing, Nothing, "", Nothing, Nothing, New Thickness(), Nothing, False, False,
                 S9_Ambiente.Ambiente.Estilo_Borda_Fundo_Modulos.Padrao, Nothing, 0, True, True, True, "")
 

@@ -51,7 +51,7 @@ Public Class UC_Informacoes_Receber
             Exit Sub
         End If
 
-        Dim Lancamento_Selecionado As View_Cli_For_Informacoes_Financeiro = e.Item
+        Dim Lancamento_Selecionado As Financeiro_Contas = e.Item
 
         Dim Tela_Historico_Cobranca = New UC_Informacoes_Historico_Cobranca(Nothing)
         Exibir_Tela(Tela_Historico_Cobranca, Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, True, 200, 0, True, Nothing, Nothing, True, Nothing)

@@ -27,6 +27,21 @@ Public Class Documentos_Informacoes_Testes
     End Sub
 
     <Fact>
+    Public Sub Busca_das_contas_segue_a_situacao_e_os_tipos_escolhidos()
+        Dim Hoje As New Date(2024, 5, 10)
+        Dim Aberta = Conta(Situacao_Conta.Em_Aberto, Hoje, 50D, 0D)
+        Dim Quitada = Conta(Situacao_Conta.Efetivada, Hoje, 80D, 80D)
+        Dim Cheque_Com_Desconto = Conta(Situacao_Conta.Efetivada, Hoje, 80D, 60D)
+        Cheque_Com_Desconto.Tipo = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Cheque)
+        Dim Contas = {Aberta, Quitada, Cheque_Com_Desconto}.AsQueryable()
+
+        ' Recebidas / Liquidadas: the settled ones paid in full; Parcela: neither cards nor cheques.
+        Assert.Equal({Quitada}, Classe_Cli_For_Informacoes.Filtrar_Situacao(Contas, True, False, True, False, False, False, False, False))
+        Assert.Equal({Aberta, Quitada}, Classe_Cli_For_Informacoes.Filtrar_Situacao(Contas, False, False, False, False, False, True, False, False))
+        Assert.Equal({Cheque_Com_Desconto}, Classe_Cli_For_Informacoes.Filtrar_Situacao(Contas, True, False, False, True, False, False, False, True))
+    End Sub
+
+    <Fact>
     Public Sub Movimentos_por_mes_do_mais_recente_sem_os_sem_data()
         Dim Movimentos = {New Movimento With {.Data = New Date(2024, 3, 2), .Preco_Final_Somado = 10D},
                           New Movimento With {.Data = New Date(2024, 4, 9), .Preco_Final_Somado = 7D},

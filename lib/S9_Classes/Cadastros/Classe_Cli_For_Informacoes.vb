@@ -217,10 +217,65 @@ Public Class Classe_Cli_For_Informacoes
         End Using
     End Function
 
-    ''' <summary>The row's payable accounts in the branch chosen.</summary>
+    ''' <summary>The situation the payables' panel chose: all, paid (settled) or still to pay (open).</summary>
+    Public Property Pagar_Sit_Todas As Boolean = True
+    Public Property Pagar_Sit_Pagas As Boolean
+    Public Property Pagar_Sit_Pagar As Boolean
+    ''' <summary>Of the paid ones: all, those paid in full, those settled for less, or only those renegotiated.</summary>
+    Public Property Pagar_Sit_Pagas_Todas As Boolean = True
+    Public Property Pagar_Sit_Pagas_Liquidadas As Boolean
+    Public Property Pagar_Sit_Pagas_Nao_Liquidadas As Boolean
+    Public Property Pagar_Sit_Pagas_Somente_Renegociadas As Boolean
+
+    ''' <summary>The situation the receivables' panel chose: all, received (settled) or still to receive (open).</summary>
+    Public Property Receber_Sit_Todas As Boolean = True
+    Public Property Receber_Sit_Recebidas As Boolean
+    Public Property Receber_Sit_Receber As Boolean
+    ''' <summary>Of the received ones: all, those paid in full, those settled for less, or only those renegotiated.</summary>
+    Public Property Receber_Sit_Recebidas_Todas As Boolean = True
+    Public Property Receber_Sit_Recebidas_Liquidadas As Boolean
+    Public Property Receber_Sit_Recebidas_Nao_Liquidadas As Boolean
+    Public Property Receber_Sit_Recebidas_Somente_Renegociadas As Boolean
+    ''' <summary>The kinds of receivable ticked (none: every kind): instalments, cards, cheques.</summary>
+    Public Property Receber_Tipo_Parcela As Boolean
+    Public Property Receber_Tipo_Cartao As Boolean
+    Public Property Receber_Tipo_Cheque As Boolean
+
+    ''' <summary>
+    ''' The accounts of the situation chosen: the settled ones (Fechadas) or the open ones (Abertas), neither: all; of
+    ''' the settled ones only those paid in full (Liquidadas), those settled for less (Nao_Liquidadas) or those that came
+    ''' from a renegotiation (Renegociadas), when one is chosen; then only the kinds ticked, none ticked: every kind
+    ''' (Parcela: any kind that is neither a card nor a cheque).
+    ''' </summary>
+    Public Shared Function Filtrar_Situacao(Consulta As IQueryable(Of Financeiro_Contas), Fechadas As Boolean, Abertas As Boolean,
+                                            Liquidadas As Boolean, Nao_Liquidadas As Boolean, Renegociadas As Boolean,
+                                            Parcela As Boolean, Cartao As Boolean, Cheque As Boolean) As IQueryable(Of Financeiro_Contas)
+        Dim Efetivada = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Efetivada)
+        Dim Aberto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
+        If Abertas Then Consulta = Consulta.Where(Function(C) C.Situacao = Aberto)
+        If Fechadas Then
+            Consulta = Consulta.Where(Function(C) C.Situacao = Efetivada)
+            If Liquidadas Then Consulta = Consulta.Where(Function(C) C.Valor_Pago >= C.Valor_Total + C.Valor_Juros + C.Valor_Multa + C.Valor_Protesto - C.Valor_Desconto)
+            If Nao_Liquidadas Then Consulta = Consulta.Where(Function(C) C.Valor_Pago < C.Valor_Total + C.Valor_Juros + C.Valor_Multa + C.Valor_Protesto - C.Valor_Desconto)
+            If Renegociadas Then Consulta = Consulta.Where(Function(C) If(C.Ordem_Renegociado_Agrupado, 0) <> 0)
+        End If
+        If Parcela OrElse Cartao OrElse Cheque Then
+            Dim Cartoes = {Tipos_Conta.Cart_o_de_Cr_dito, Tipos_Conta.Cart_o_de_D_bito, Tipos_Conta.Cart_o_de_Conv_nio, Tipos_Conta.Cartoes}.Select(Function(T) Classe_Financeiro_Contas_Filtros_v2.Codigo(T)).ToList()
+            Dim Cheques = {Tipos_Conta.Cheque, Tipos_Conta.Cheque_Pre, Tipos_Conta.Cheque_A_Vista, Tipos_Conta.Cheque_Prazo}.Select(Function(T) Classe_Financeiro_Contas_Filtros_v2.Codigo(T)).ToList()
+            Consulta = Consulta.Where(Function(C) (Cartao AndAlso Cartoes.Contains(C.Tipo)) OrElse (Cheque AndAlso Cheques.Contains(C.Tipo)) OrElse
+                                          (Parcela AndAlso Not Cartoes.Contains(C.Tipo) AndAlso Not Cheques.Contains(C.Tipo)))
+        End If
+        Return Consulta
+    End Function
+
+    ''' <summary>The row's payable accounts in the branch and situation chosen.</summary>
     Public ReadOnly Property Lista_Contas_Pagar As List(Of Financeiro_Contas)
         Get
-            If _Lista_Contas_Pagar Is Nothing Then _Lista_Contas_Pagar = Ler(Contas(Pagar_Receber.Pagar, Filial_De(Detalhe_Filial_Pagar)))
+            If _Lista_Contas_Pagar Is Nothing Then
+                Dim Consulta = Contas(Pagar_Receber.Pagar, Filial_De(Detalhe_Filial_Pagar))
+                Dim Pagas = Pagar_Sit_Pagas, A_Pagar = Pagar_Sit_Pagar, Liquidadas = Pagar_Sit_Pagas_Liquidadas, Nao_Liquidadas = Pagar_Sit_Pagas_Nao_Liquidadas, Renegociadas = Pagar_Sit_Pagas_Somente_Renegociadas
+                _Lista_Contas_Pagar = Ler(Function(Contexto) Filtrar_Situacao(Consulta(Contexto), Pagas, A_Pagar, Liquidadas, Nao_Liquidadas, Renegociadas, False, False, False))
+            End If
             Return _Lista_Contas_Pagar
         End Get
     End Property
@@ -325,9 +380,12 @@ Public Class Classe_Cli_For_Informacoes
         Return Task.Run(Sub() Mover_Variaveis_Temp_Para_Normal(Totais_Pagar().Where(Function(T) {"Pagas_Recebidas", "Abertas", "Vencidas"}.Contains(T.Key)).ToDictionary(Function(T) T.Key, Function(T) T.Value), Tabela_Pagar_Valores_Tela))
     End Function
 
-    ''' <summary>Builds the search of the row's receivables in the branch chosen.</summary>
+    ''' <summary>Builds the search of the row's receivables in the branch, situation and kinds chosen.</summary>
     Public Sub Montar_Select_Receber()
-        _Consulta_Receber = Contas(Pagar_Receber.Receber, Filial_De(Detalhe_Filial_Receber))
+        Dim Consulta = Contas(Pagar_Receber.Receber, Filial_De(Detalhe_Filial_Receber))
+        Dim Recebidas = Receber_Sit_Recebidas, A_Receber = Receber_Sit_Receber, Liquidadas = Receber_Sit_Recebidas_Liquidadas, Nao_Liquidadas = Receber_Sit_Recebidas_Nao_Liquidadas, Renegociadas = Receber_Sit_Recebidas_Somente_Renegociadas
+        Dim Parcela = Receber_Tipo_Parcela, Cartao = Receber_Tipo_Cartao, Cheque = Receber_Tipo_Cheque
+        _Consulta_Receber = Function(Contexto) Filtrar_Situacao(Consulta(Contexto), Recebidas, A_Receber, Liquidadas, Nao_Liquidadas, Renegociadas, Parcela, Cartao, Cheque)
     End Sub
 
     ''' <summary>Reads the receivables of the search built (Montar_Select_Receber) into their list.</summary>

@@ -20,6 +20,9 @@ Public Class Classe_Credito_Lancamento
     Public ReadOnly Property Detalhe_Filial As New Detalhes_Sub_Tabela(Of Filiais)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
     Public Property Data_Inicial As Date?
     Public Property Data_Final As Date?
+    ''' <summary>List the entries that add to the credit (the customer leaves it) / that take from it (it is given back).</summary>
+    Public Property Mostrar_Lanc_Adicoes As Boolean = True
+    Public Property Mostrar_Lanc_Retiradas As Boolean
 
     Private _Saldo_Disponivel As Decimal
     ''' <summary>What is left of the credits (Retorna_Saldo_Disponivel).</summary>
@@ -38,16 +41,20 @@ Public Class Classe_Credito_Lancamento
         End Get
     End Property
 
-    ''' <summary>The accounts of the credits of the customer / supplier, of the branch, issued in the period, by date.</summary>
+    ''' <summary>The accounts of the credits of the customer / supplier, of the branch, issued in the period, of the kinds of entry shown (additions, withdrawals), by date.</summary>
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
         Dim Cli_For = _Ordem_Cli_For
         Dim Filial = Ordem_Filial
         Dim Inicio = If(Data_Inicial, Date.MinValue).Date
         Dim Fim = If(Data_Final, Date.MaxValue.Date).Date.AddDays(If(Data_Final.HasValue, 1, 0))
+        Dim Adicoes = Mostrar_Lanc_Adicoes, Retiradas = Mostrar_Lanc_Retiradas
+        Dim Adicao = CInt(Credito_Fornecedor_Acao_Valor_Movimentado.Pagamento_Cliente_Para_Empresa).ToString()
+        Dim Retirada = CInt(Credito_Fornecedor_Acao_Valor_Movimentado.Retirada_Empresa_Para_Cliente).ToString()
         Return From C In Contexto_Pesquisa.Set(Of Financeiro_Contas)()
                Join V In Contexto_Pesquisa.Set(Of View_Financeiro_Credito)() On V.Ordem_Financeiro_Contas Equals C.Ordem
                Where V.Ordem_Cli_For = Cli_For AndAlso (Filial = 0 OrElse V.Ordem_Filial = Filial) AndAlso
-                     C.Data_Emissao >= Inicio AndAlso C.Data_Emissao < Fim
+                     C.Data_Emissao >= Inicio AndAlso C.Data_Emissao < Fim AndAlso
+                     ((Adicoes AndAlso Retiradas) OrElse (Adicoes AndAlso V.Acao = Adicao) OrElse (Retiradas AndAlso V.Acao = Retirada))
                Order By C.Data_Emissao, C.Ordem
                Select C
     End Function
