@@ -32,6 +32,7 @@ Public Class UC_Informacoes_OS
 #Region "Remontar Pesquisa"
 
     Private Async Sub Remontar_Pesquisa()
+        Tela_Pai.Controlador.Limpar_Movimentos()
 
 
     End Sub

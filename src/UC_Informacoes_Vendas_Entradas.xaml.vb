@@ -81,6 +81,7 @@ Public Class UC_Informacoes_Vendas_Entradas
     End Sub
 
     Private Async Sub Remontar_Pesquisa()
+        Tela_Pai.Controlador.Limpar_Movimentos()
 
     End Sub
 

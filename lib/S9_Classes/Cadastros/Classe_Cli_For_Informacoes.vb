@@ -109,21 +109,32 @@ Public Class Classe_Cli_For_Informacoes
     Private _Itens As List(Of View_Movimento_Prod_Serv)
     Private _Ordens_Servico As List(Of Movimento)
 
-    Private Sub Limpar_Movimentos()
+    ''' <summary>The period of the sales, entries and service orders listed (a date left empty: no limit on that side).</summary>
+    Public Property Data_Inicial_Movimento As Date?
+    Public Property Data_Final_Movimento As Date?
+
+    ''' <summary>Clears the movements' lists, so they are read again (in the branch and period chosen) when shown.</summary>
+    Public Sub Limpar_Movimentos()
         _Movimentos = Nothing
         _Itens = Nothing
         _Ordens_Servico = Nothing
+        For Each Nome In {"Lista_Movimento_Sem_Agrupamento", "Lista_Movimento_Sequencia", "Lista_Movimento_Mes_Ano", "Lista_Movimento_OS"}
+            Envia_Propriedade_Alterada(Nome)
+        Next
     End Sub
 
-    ''' <summary>The row's movements not deleted, in the branch chosen, newest first.</summary>
+    ''' <summary>The row's movements not deleted, in the branch and period chosen, newest first.</summary>
     Private ReadOnly Property Movimentos As List(Of Movimento)
         Get
             If _Movimentos Is Nothing Then
                 Dim Cli_For = Ordem_Cli_For
                 Dim Filial = Filial_De(Detalhe_Filial_Movimento)
+                Dim Com_Inicio = Data_Inicial_Movimento.HasValue, Inicio = If(Data_Inicial_Movimento, Date.Today).Date
+                Dim Com_Fim = Data_Final_Movimento.HasValue, Fim = If(Data_Final_Movimento, Date.Today).Date.AddDays(1)
                 Using Contexto = Conectar()
                     _Movimentos = Contexto.Set(Of Movimento)().AsNoTracking().
-                        Where(Function(M) M.Ordem_Cli_For = Cli_For AndAlso (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S")).
+                        Where(Function(M) M.Ordem_Cli_For = Cli_For AndAlso (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
+                                          (Not Com_Inicio OrElse M.Data >= Inicio) AndAlso (Not Com_Fim OrElse M.Data < Fim)).
                         OrderByDescending(Function(M) M.Data).ThenByDescending(Function(M) M.Sequencia).ToList()
                 End Using
             End If
