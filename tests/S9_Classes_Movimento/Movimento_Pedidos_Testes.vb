@@ -23,6 +23,16 @@ Public Class Movimento_Pedidos_Testes
     End Sub
 
     <Fact>
+    Public Sub Entrada_De_Operacao_De_Pedido_De_Compra_E_Pedido_Para_A_Tela_De_Entradas()
+        ' The order conversion registers the kind as Pedido_Compra; the purchase screen's order actions check Pedido_de_Compra.
+        Dim Entrada As New Classe_Movimento_Entrada_Tela_Entrada()
+        Entrada.Linha = New Movimento With {.Entrada_Saida = "E"}
+        Entrada.Controlador_Operacoes.Linha = New Operacoes With {.Ordem = 3, .Entrada_Saida = "E", .Tipo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Entrada.Pedido_Compra))}
+        Assert.True(Entrada.Linha.Tipo_Operacao = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Entrada.Pedido_de_Compra))
+        Assert.False(Entrada.Linha.Tipo_Operacao = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Entrada.Consignado))
+    End Sub
+
+    <Fact>
     Public Sub Recebe_So_Transferencia_Efetivada_Para_A_Filial_E_Nao_Recebida()
         Dim Efetivada = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Situacao_Transferencia.Efetivada)
         Dim Pendente = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Situacao_Transferencia.Pendente)

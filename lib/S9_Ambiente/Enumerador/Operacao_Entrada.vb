@@ -6,8 +6,9 @@ Namespace Enumerador
         Consignado
         Devolucao_de_Cheques
         Emprestimo
-        Pedido_Compra
-        Devolucao_Consignacao
+        ' The purchase screen and the order conversion name the purchase order in two ways; both carry one code.
+        Pedido_Compra = Pedido_de_Compra
+        Devolucao_Consignacao = 6
         Devolucao_Venda
         Ativo_Imobilizado
         Compra_Consignado
