@@ -105,6 +105,23 @@ Public Class Movimento_Saida_Testes
         Assert.Equal(S9_Ambiente.Enumerador.Tipos_Operacao.Saida, Venda.Tipo_Operacao)
     End Sub
 
+    ''' <summary>The screens name one kind in several ways: a check written with one name holds for an operation registered under another.</summary>
+    <Fact>
+    Public Sub Tipo_Da_Operacao_Vale_Por_Todos_Os_Seus_Nomes()
+        Dim Saida As New Classe_Movimento_Saida_Tela_Saida(True)
+        Saida.Linha = New Movimento With {.Entrada_Saida = "S"}
+        Saida.Controlador_Operacoes.Linha = New Operacoes With {.Ordem = 5, .Entrada_Saida = "S", .Tipo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Saida.Orçamento_Venda))}
+        Assert.True(Saida.Linha.Tipo_Operacao = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Saida.Tipo_9_Saida_Orcamento))
+        Assert.True(Saida.Linha.Tipo_Operacao = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Saida.Orcamento))
+        Assert.False(Saida.Linha.Tipo_Operacao = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Saida.Pedido_Venda))
+        ' A sale keeps its code under every name; a sales order is no consigned goods' purchase.
+        Saida.Controlador_Operacoes.Linha = New Operacoes With {.Ordem = 6, .Entrada_Saida = "S", .Tipo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Saida.Saida_Venda))}
+        Assert.Equal("VND", Saida.Linha.Tipo_Operacao)
+        Saida.Controlador_Operacoes.Linha = New Operacoes With {.Ordem = 7, .Entrada_Saida = "S", .Tipo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Saida.Pedido))}
+        Assert.True(Saida.Linha.Tipo_Operacao = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Saida.PEDIDO_DE_VENDA))
+        Assert.False(Saida.Operacao_Consignacao)
+    End Sub
+
     Private Shared Function Movimento_Item_Estoque(Estoque As Func(Of Integer, Decimal), ParamArray Itens() As Movimento_Item) As String
         Return Classe_Movimento_Item.Mensagem_Sem_Estoque(Itens, Estoque)
     End Function

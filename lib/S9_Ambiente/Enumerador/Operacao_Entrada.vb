@@ -1,29 +1,35 @@
 Namespace Enumerador
 
+    ' The screens name some kinds in more than one way; every name of a kind carries its code (the names
+    ' after the first are at the end). Where the first name's number is also that of an exit kind a check
+    ' compares without the direction, the kind takes another of its names'.
     Public Enum Operacao_Entrada
         <Enumerador("DEV")> Devolucao_de_Mercadoria_de_Cliente
         Pedido_de_Compra
-        Consignado
-        Devolucao_de_Cheques
+        Devolucao_de_Cheques = 3
         Emprestimo
-        ' The purchase screen and the order conversion name the purchase order in two ways; both carry one code.
-        Pedido_Compra = Pedido_de_Compra
         Devolucao_Consignacao = 6
         Devolucao_Venda
         Ativo_Imobilizado
         Compra_Consignado
-        Devolucao_Consignado
-        Compra
-        Entrada_Compra
-        Entrada_Cessao_Tecnica
-        Entrada_Devolucao_Consignacao
-        Compras
-        Inicial
+        Compra = 11
+        Inicial = 16
         Fracionamento
         Ordem_Servico
         Inventario
         Pre_Venda_Consignado
         Clicou_Lupa
+        ' A purchase order (the purchase screen, the order conversion, the product stock's pending purchase orders).
+        Pedido_Compra = Pedido_de_Compra
+        Compras = Pedido_de_Compra
+        ' A consignment or loan in (the product stock's loans, the consignment settings' new consignment).
+        Consignado = Emprestimo
+        Entrada_Cessao_Tecnica = Emprestimo
+        ' A purchase (the consignment settings' purchase operation).
+        Entrada_Compra = Compra
+        ' A return of consigned goods.
+        Devolucao_Consignado = Devolucao_Consignacao
+        Entrada_Devolucao_Consignacao = Devolucao_Consignacao
     End Enum
 
 End Namespace

@@ -45,7 +45,7 @@ Public Class Classe_Financeiro_Diario_Relatorio
     ''' </summary>
     Friend Shared ReadOnly Tipos_Movimento As New Dictionary(Of String, (Titulo As String, Chaves As String())) From {
         {"Vendas", ("Vendas", Chaves(Enumerador.Tipos_Operacao.Saida, Enumerador.Operacao_Saida.Venda))},
-        {"Compras", ("Compras", Chaves(Enumerador.Tipos_Operacao.Entrada, Enumerador.Operacao_Entrada.Compra, Enumerador.Operacao_Entrada.Entrada_Compra, Enumerador.Operacao_Entrada.Compras))},
+        {"Compras", ("Compras", Chaves(Enumerador.Tipos_Operacao.Entrada, Enumerador.Operacao_Entrada.Compra, Enumerador.Operacao_Entrada.Entrada_Compra))},
         {"TRS", ("Transferências de Saída", Chaves(Enumerador.Tipos_Operacao.Saida, Enumerador.Operacao_Saida.Transferencia))},
         {"TRE", ("Transferências de Entrada", {"E|TRE"})},
         {"AJS", ("Ajustes de Saída", {"S|AJS"})},

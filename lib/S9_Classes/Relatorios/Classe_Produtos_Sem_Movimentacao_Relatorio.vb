@@ -84,7 +84,7 @@ Public Class Classe_Produtos_Sem_Movimentacao_Relatorio
         {"Operacoes_Saida_Reserva_Mercadorias", Codigos(Enumerador.Operacao_Saida.Reserva)},
         {"Operacoes_Saida_VEF", Codigos(Enumerador.Operacao_Saida.Entrega_Futura)},
         {"Operacoes_Saida_Pedido_Venda", Codigos(Enumerador.Operacao_Saida.Pedido_Venda)},
-        {"Operacoes_Entrada_Compra", Codigos(Enumerador.Operacao_Entrada.Compra, Enumerador.Operacao_Entrada.Entrada_Compra, Enumerador.Operacao_Entrada.Compras)},
+        {"Operacoes_Entrada_Compra", Codigos(Enumerador.Operacao_Entrada.Compra, Enumerador.Operacao_Entrada.Entrada_Compra)},
         {"Operacoes_Entrada_Compra_Produtos_Consignados", Codigos(Enumerador.Operacao_Entrada.Compra_Consignado)},
         {"Operacoes_Entrada_Recebimento_Consignacao", Codigos(Enumerador.Operacao_Entrada.Consignado)},
         {"Operacoes_Entrada_Devolucao_Produtos_Consignados", Codigos(Enumerador.Operacao_Entrada.Devolucao_Consignado, Enumerador.Operacao_Entrada.Devolucao_Consignacao, Enumerador.Operacao_Entrada.Entrada_Devolucao_Consignacao)},
