@@ -817,12 +817,12 @@ Public Class Movimento
         End Set
     End Property
 
-    Private _Retencao_CSLL As String
-    Public Property Retencao_CSLL As String
+    Private _Retencao_CSLL As Decimal
+    Public Property Retencao_CSLL As Decimal
         Get
             Return _Retencao_CSLL
         End Get
-        Set(value As String)
+        Set(value As Decimal)
             SetProperty(_Retencao_CSLL, value)
         End Set
     End Property
