@@ -10,11 +10,23 @@ Partial Public Class Tela_Rel_Prod_Serv
     Inherits JaltaRioControls.JaltaRioTela_Acoplavel
     Implements INotifyPropertyChanged
 
+    ''' <summary>The plain print: the report without the advanced tab's period.</summary>
+    Private Sub Imprimir_Produto()
+        Controlador.Relatorio_Avancado = False
+        _Imprimir_Click_000(btnImprimir, Nothing)
+    End Sub
+
+    ''' <summary>The advanced print: the report keeps the advanced tab's period of registration when asked.</summary>
+    Private Sub After_Imprimir_Produto()
+        Controlador.Relatorio_Avancado = True
+        _Imprimir_Click_000(btnImprimir, Nothing)
+    End Sub
+
     ''' <summary>
     ''' Prints the products and services report. Validation failures arrive as typed exceptions that
     ''' carry Nome_Campo. Each one is routed to the field that caused it.
     ''' </summary>
-    Private Async Sub _Imprimir_Click_000(sender As Object, e As RoutedEventArgs) Handles btnImprimir.Click
+    Private Async Sub _Imprimir_Click_000(sender As Object, e As RoutedEventArgs)
         Dim _Tela_Espera As New Espera_Circular
         Dim _Ctrl_Focado As Windows.UIElement = Nothing
         Dim _Tab_Index As Windows.Controls.UserControl = Nothing

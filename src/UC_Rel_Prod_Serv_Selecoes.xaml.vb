@@ -145,7 +145,7 @@ Public Partial Class UC_Rel_Prod_Serv_Selecoes
 
     Private Sub IdealSoftTextBox7_Clicou_Lupa(sender As Object, e As RoutedEventArgs) Handles Descricao_Pesquisa1.Clicou_Lupa
 
-        Dim Detalhe_Pesquisa_1 As Detalhes_Sub_Tabela(Of Pesquisa_1) = Tela_Pai.Controlador.Detalhe_Pesquisa_1
+        Dim Detalhe_Pesquisa_1 As Detalhes_Sub_Tabela(Of Pesquisa1) = Tela_Pai.Controlador.Detalhe_Pesquisa_1
         ' The title comes from the name configured for the custom search field. A zero margin is
         ' used here instead of the wider 200/70 margin of the other lookups.
         Detalhe_Pesquisa_1.Selecionar(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Tela_Pai.Controlador.Pesquisa1 & " - Busca", Descricao_Pesquisa1, Nothing, Descricao_Pesquisa1.Text, Function(A) A.Inativo = False AndAlso A.Ordem > 0, Nothing, Nothing, "", Nothing, Nothing, New Thickness(), Nothing, False, False, Estilo_Borda_Fundo_Modulos.Padrao, Nothing, 0, True, True, True, "")
@@ -154,14 +154,14 @@ Public Partial Class UC_Rel_Prod_Serv_Selecoes
 
     Private Sub IdealSoftTextBox8_Clicou_Lupa(sender As Object, e As RoutedEventArgs) Handles Descricao_Pesquisa2.Clicou_Lupa
 
-        Dim Detalhe_Pesquisa_2 As Detalhes_Sub_Tabela(Of Pesquisa_2) = Tela_Pai.Controlador.Detalhe_Pesquisa_2
+        Dim Detalhe_Pesquisa_2 As Detalhes_Sub_Tabela(Of Pesquisa2) = Tela_Pai.Controlador.Detalhe_Pesquisa_2
         Detalhe_Pesquisa_2.Selecionar(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Tela_Pai.Controlador.Pesquisa2 & " - Busca", Descricao_Pesquisa2, Nothing, Descricao_Pesquisa2.Text, Function(A) A.Inativo = False AndAlso A.Ordem > 0, Nothing, Nothing, "", Nothing, Nothing, New Thickness(), Nothing, False, False, Estilo_Borda_Fundo_Modulos.Padrao, Nothing, 0, True, True, True, "")
 
     End Sub
 
     Private Sub IdealSoftTextBox9_Clicou_Lupa(sender As Object, e As RoutedEventArgs) Handles Descricao_Pesquisa3.Clicou_Lupa
 
-        Dim Detalhe_Pesquisa_3 As Detalhes_Sub_Tabela(Of Pesquisa_3) = Tela_Pai.Controlador.Detalhe_Pesquisa_3
+        Dim Detalhe_Pesquisa_3 As Detalhes_Sub_Tabela(Of Pesquisa3) = Tela_Pai.Controlador.Detalhe_Pesquisa_3
         Detalhe_Pesquisa_3.Selecionar(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Tela_Pai.Controlador.Pesquisa3 & " - Busca", Descricao_Pesquisa3, Nothing, Descricao_Pesquisa3.Text, Function(A) A.Inativo = False AndAlso A.Ordem > 0, Nothing, Nothing, "", Nothing, Nothing, New Thickness(), Nothing, False, False, Estilo_Borda_Fundo_Modulos.Padrao, Nothing, 0, True, True, True, "")
 
     End Sub

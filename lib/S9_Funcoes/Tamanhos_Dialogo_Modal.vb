@@ -93,4 +93,5 @@ Public Enum Tamanhos_Dialogo_Modal
     Um_Quarto
     Modal_Ajuste_Altura_Conteudo
     ExtraPequeno
+    Tela_Dialogo_Modal_Tamanho_Igual_Conteudo
 End Enum

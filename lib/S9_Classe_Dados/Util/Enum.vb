@@ -359,6 +359,7 @@ Namespace Util.Log
             Tela_Relatorio_Movimento_Vendas
             Tela_Relatorio_NFCe_Emitidas
             Tela_Relatorio_Por_Produto
+            Tela_Relatorio_Produtos_e_Servicos
             Tela_Relatorio_Saidas
             Tela_Relatorio_Vendas_De_Produtos_Por_Cliente
             Tela_RelComissoesResumoVendedor
