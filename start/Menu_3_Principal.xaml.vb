@@ -276,6 +276,7 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Serviços Executados", "Relatorio_Servicos_Executados", Function() New Tela_Rel_Servicos_Executados)
         Entrada(SubMenu_Relatorios, "Limite de Crédito", "Relatorio_Limite_Credito", Function() New Tela_Rel_Limite_Credito)
         Entrada(SubMenu_Relatorios, "Conta Cliente", "Relatorio_Conta_Cliente", Function() New Tela_Rel_Conta_Cliente)
+        Entrada(SubMenu_Relatorios, "Produtos e Serviços", "Relatorio_Prod_Serv", Function() If(Ambiente.Fiscal.Geral.Executando_Fiscal, New Tela_Rel_Prod_Serv_Fiscal, New Tela_Rel_Prod_Serv))
         Entrada(SubMenu_Relatorios, "Consignações - Saídas", "Relatorio_Consignacao_Saida", Function() New Tela_Rel_Consignacao(S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorio_Movimento_Tipo_Movimento.Saida))
         Entrada(SubMenu_Relatorios, "Consignações - Entradas", "Relatorio_Consignacao_Entrada", Function() New Tela_Rel_Consignacao(S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorio_Movimento_Tipo_Movimento.Entrada_Normal))
         Entrada(SubMenu_Relatorios, "Entradas por CFOP", "Relatorio_Entradas_CFOP", Function() New Tela_Rel_Vendas_Entradas_CFOP(S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorio_Movimento_Tipo_Movimento.Entrada))
