@@ -1,3 +1,4 @@
+Imports JaltaRio_Funcoes
 Imports S9_Ambiente
 Imports S9_Classe_Dados
 Imports S9_Excecao.Excecoes.Validacao
@@ -17,6 +18,12 @@ Public Class Classe_Movimento_Prod_Serv_DI
         MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
         _Item = Item
     End Sub
+
+    ''' <summary>The transport routes offered for Via_Transporte (code and name).</summary>
+    Public Shared ReadOnly Property Vias_Transporte As Lista_Combo = Ex_Enumeradores.Listar(Of Enumerador.Movimento.Via_Transporte)(Nothing)
+
+    ''' <summary>The kinds of import offered for Forma_Importacao (code and name).</summary>
+    Public Shared ReadOnly Property Formas_Importacao As Lista_Combo = Ex_Enumeradores.Listar(Of Enumerador.Movimento.Forma_Importacao)(Nothing)
 
     ''' <summary>The exporter of the declaration.</summary>
     Public ReadOnly Property Detalhe_Fornecedor As New Detalhes_Sub_Tabela(Of Cli_For, View_Movimento_Prod_Serv_DI)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
