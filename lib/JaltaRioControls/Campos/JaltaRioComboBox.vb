@@ -153,6 +153,7 @@ Public Class JaltaRioComboBox
     Protected Overrides Sub OnSelectionChanged(e As SelectionChangedEventArgs)
         MyBase.OnSelectionChanged(e)
         If Not Equals(Valor, SelectedValue) Then SetCurrentValue(ValorProperty, SelectedValue)
+        If Not Equals(Selected_Value, SelectedValue) Then SetCurrentValue(Selected_ValueProperty, SelectedValue)
         If SelectedItem IsNot Nothing AndAlso Mensagem_Erro <> "" Then Mensagem_Erro = ""
     End Sub
 
@@ -256,7 +257,7 @@ Public Class JaltaRioComboBox
         End Set
     End Property
 
-    Public Shared ReadOnly Selected_ValueProperty As DependencyProperty = DependencyProperty.Register("Selected_Value", GetType(Object), GetType(JaltaRioComboBox))
+    Public Shared ReadOnly Selected_ValueProperty As DependencyProperty = DependencyProperty.Register("Selected_Value", GetType(Object), GetType(JaltaRioComboBox), New PropertyMetadata(Nothing, AddressOf Valor_Mudou))
     Public Property Selected_Value As Object
         Get
             Return CType(GetValue(Selected_ValueProperty), Object)

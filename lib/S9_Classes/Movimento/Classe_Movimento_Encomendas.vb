@@ -226,11 +226,49 @@ Public Class Classe_Movimento_Encomendas
 #End Region
 
 #Region "Filtros da busca"
+    Private _Data_Encomenda_Busca As Date?
+    Private _Sequencia_Encomenda_Busca As Integer
+    Private _Codigo_Produto_Busca As String = ""
+    Private _Nome_Produto_Busca As String = ""
+
+    ''' <summary>The search panel's fields show these filters, also when the panel clears or fills them.</summary>
     Public Property Data_Encomenda_Busca As Date?
+        Get
+            Return _Data_Encomenda_Busca
+        End Get
+        Set(value As Date?)
+            _Data_Encomenda_Busca = value
+            Envia_Propriedade_Alterada()
+        End Set
+    End Property
     Public Property Sequencia_Encomenda_Busca As Integer
-    Public Property Codigo_Produto_Busca As String = ""
+        Get
+            Return _Sequencia_Encomenda_Busca
+        End Get
+        Set(value As Integer)
+            _Sequencia_Encomenda_Busca = value
+            Envia_Propriedade_Alterada()
+        End Set
+    End Property
+    Public Property Codigo_Produto_Busca As String
+        Get
+            Return _Codigo_Produto_Busca
+        End Get
+        Set(value As String)
+            _Codigo_Produto_Busca = value
+            Envia_Propriedade_Alterada()
+        End Set
+    End Property
     Public Property Ordem_Produto_Busca As Integer
-    Public Property Nome_Produto_Busca As String = ""
+    Public Property Nome_Produto_Busca As String
+        Get
+            Return _Nome_Produto_Busca
+        End Get
+        Set(value As String)
+            _Nome_Produto_Busca = value
+            Envia_Propriedade_Alterada()
+        End Set
+    End Property
     Public Property Ordem_Cor_Busca As Integer
     Public Property Ordem_Tamanho_Busca As Integer
     ''' <summary>The situation searched (a code of Situacao_Encomenda; "" any).</summary>
