@@ -32,7 +32,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
         Controlador_Movimento.Verificar_Operacao_Liberada_Funcionario(Controlador_Movimento.Controlador_Operacoes.Linha.Ordem)
 
 
-        Dim Array_Tipos_Operacao_Entrada As Object()
+        Dim Array_Tipos_Operacao_Entrada As String()
         ' The offline block is skipped while the fiscal module is running.
         If Ambiente.Banco_Dados.Base_OffLine AndAlso Not Ambiente.Fiscal.Geral.Executando_Fiscal Then
             Array_Tipos_Operacao_Entrada = {Ler_Codigo(Enumerador.Operacao_Saida.Pre_Venda),

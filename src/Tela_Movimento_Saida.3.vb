@@ -84,7 +84,7 @@ Partial Public Class Tela_Movimento_Saida
 
         ' Service operations and reservations need at least one product among the non-deleted
         ' items; a reservation holding only service lines is rejected.
-        If {Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Saida.NOTA_SERVICO_MODELO_24),
+        If New String() {Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Saida.NOTA_SERVICO_MODELO_24),
             Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Saida.CUPOM_SERVICO_MODELO_24),
             Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Saida.RESERVADO)}.Contains(Me.Controlador_Movimento.Linha.Tipo_Operacao) AndAlso Me.Controlador_Movimento.Controlador_Itens.Lista_Produtos_Sem_Excluidos.Count = 0 Then
             ' The message uses the display name of the operation code, for example the name of

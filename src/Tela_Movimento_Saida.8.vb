@@ -125,7 +125,7 @@ Partial Public Class Tela_Movimento_Saida
                 ' A supplier return or stock adjustment is marked as an adjustment note. Every
                 ' other operation type is marked as a referenced note. The purpose is set on the
                 ' line before the screen is shown.
-                If { _
+                If New String() { _
                     JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Saida.SAIDA_DEVOLUCAO_FORNECEDOR), _
                     JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Saida.SAIDA_AJUSTE_ESTOQUE)}.Contains(Controlador_Movimento.Controlador_Operacoes.Linha.Tipo) Then
                     Controlador_Movimento.Linha.Finalidade = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Movimento.Finalidade_NFe.NFE_AJUSTE)

@@ -122,6 +122,25 @@ Public Class Movimento_Saida_Testes
         Assert.False(Saida.Operacao_Consignacao)
     End Sub
 
+    ''' <summary>
+    ''' The save checks hold the movement's kind, as text, against entry and exit kinds together: a numeric kind is found,
+    ''' and a DAV or a future delivery sale is neither the return of a sale nor a fixed asset.
+    ''' </summary>
+    <Fact>
+    Public Sub Tipos_Comparados_Sem_Direcao_Como_Texto()
+        Dim Saida As New Classe_Movimento_Saida_Tela_Saida(True)
+        Saida.Linha = New Movimento With {.Entrada_Saida = "S"}
+        Dim Reservados As String() = {JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Entrada.Devolucao_Venda),
+                                      JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Entrada.Ativo_Imobilizado),
+                                      JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Saida.Ativo_Imobilizado)}
+        Saida.Controlador_Operacoes.Linha = New Operacoes With {.Ordem = 8, .Entrada_Saida = "S", .Tipo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Saida.Ativo_Imobilizado))}
+        Assert.Contains(Saida.Linha.Tipo_Operacao, Reservados)
+        For Each Tipo In {S9_Ambiente.Enumerador.Operacao_Saida.Dav, S9_Ambiente.Enumerador.Operacao_Saida.Entrega_Futura}
+            Saida.Controlador_Operacoes.Linha = New Operacoes With {.Ordem = 9, .Entrada_Saida = "S", .Tipo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Tipo))}
+            Assert.DoesNotContain(Saida.Linha.Tipo_Operacao, Reservados)
+        Next
+    End Sub
+
     Private Shared Function Movimento_Item_Estoque(Estoque As Func(Of Integer, Decimal), ParamArray Itens() As Movimento_Item) As String
         Return Classe_Movimento_Item.Mensagem_Sem_Estoque(Itens, Estoque)
     End Function

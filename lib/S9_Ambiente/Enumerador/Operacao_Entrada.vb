@@ -9,9 +9,10 @@ Namespace Enumerador
         Devolucao_de_Cheques = 3
         Emprestimo
         Devolucao_Consignacao = 6
-        Devolucao_Venda
-        Ativo_Imobilizado
-        Compra_Consignado
+        ' The save checks compare the sale's return and the fixed asset without the direction: numbers no exit kind has.
+        Devolucao_Venda = 5
+        Ativo_Imobilizado = 12
+        Compra_Consignado = 9
         Compra = 11
         Inicial = 16
         Fracionamento
