@@ -7,8 +7,9 @@ Namespace Enumerador.Financeiro
         <Enumerador(2, "", 0)> Caixa_Sem_Movimento
         <Enumerador(3, "", 0)> Nenhum
         Sem_Sinal
-        <Enumerador(5, "", 1)> Entrar_Caixa
-        <Enumerador(6, "", -1)> Sair_Caixa
+        ' Put in and taken out of the cash register: the same as Credito and Debito (the money tab's list offers those).
+        <Enumerador(0, "", 1)> Entrar_Caixa = Credito
+        <Enumerador(1, "", -1)> Sair_Caixa = Debito
     End Enum
 
 End Namespace
