@@ -1,6 +1,7 @@
 Imports S9_Ambiente
 Imports S9_Ambiente.Enumerador.Financeiro
 Imports S9_Classes
+Imports S9_Excecao.Excecoes.Validacao
 Imports Xunit
 
 Public Class Movimento_Caixa_Dinheiro_Testes
@@ -17,6 +18,24 @@ Public Class Movimento_Caixa_Dinheiro_Testes
         Next
         Assert.Equal({"AD", "RM"}, Permissoes)
         Assert.Equal("0", Classe_Financeiro_Contas_Filtros_v2.Codigo(Credito_Debito.Entrar_Caixa))
+    End Sub
+
+    <Fact>
+    Public Sub Dinheiro_So_Vai_Para_Outro_Caixa_Quando_Sai_Do_Caixa()
+        Dim Movimento As New Classe_Movimento_Caixa_v2
+        Movimento.Detalhe_Filial.Desabilita_Buscas = True
+        Movimento.Detalhe_Caixa.Desabilita_Buscas = True
+        Movimento.Detalhe_Filial.Valor_Salvar = 1
+        Movimento.Detalhe_Caixa.Valor_Salvar = 4
+        With Movimento.Controlador_Aba_Dinheiro
+            .Detalhe_Caixa.Desabilita_Buscas = True
+            .Detalhe_Caixa.Valor_Salvar = 5
+            .Valor = 50D
+            .Acao = Credito_Debito.Entrar_Caixa
+            Assert.Equal("Caixa", Assert.Throws(Of Campo_Incorreto)(Sub() Movimento.Validar()).Nome_Campo)
+            .Acao = Credito_Debito.Sair_Caixa
+            Movimento.Validar()
+        End With
     End Sub
 
 End Class
