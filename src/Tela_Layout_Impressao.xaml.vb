@@ -1162,7 +1162,7 @@ Public Class PrintLayoutScreen
     End Sub
 
     Private Sub _Controlador_Layout_Campo_Linha_PropertyChanged(ByVal sender As Object, ByVal e As PropertyChangedEventArgs) Handles _Controlador_Layout.Campo_Linha_PropertyChanged
-        If {Ex_Enumeradores.Ler_Codigo(Enumerador.Layout_Configuravel.Enum_Tipos_Layout.Requisicao),
+        If New String() {Ex_Enumeradores.Ler_Codigo(Enumerador.Layout_Configuravel.Enum_Tipos_Layout.Requisicao),
             Ex_Enumeradores.Ler_Codigo(Enumerador.Layout_Configuravel.Enum_Tipos_Layout.Transportadora_Em_Massa)}.Contains(Controlador_Layout.Linha.Tipo_Layout) Then Exit Sub
 
         Select Case e.PropertyName
@@ -1181,7 +1181,7 @@ Public Class PrintLayoutScreen
     Private Sub _Controlador_Layout_PropertyChanged(ByVal sender As Object, ByVal e As PropertyChangedEventArgs) Handles _Controlador_Layout.PropertyChanged
         If e.PropertyName = "Linha" Then
             ' Same rule for a full record change, so the zeros are kept for those two types.
-            If {Ex_Enumeradores.Ler_Codigo(Enumerador.Layout_Configuravel.Enum_Tipos_Layout.Requisicao),
+            If New String() {Ex_Enumeradores.Ler_Codigo(Enumerador.Layout_Configuravel.Enum_Tipos_Layout.Requisicao),
                 Ex_Enumeradores.Ler_Codigo(Enumerador.Layout_Configuravel.Enum_Tipos_Layout.Transportadora_Em_Massa)}.Contains(Controlador_Layout.Linha.Tipo_Layout) Then Exit Sub
             Margem_Superior = CInt(Controlador_Layout.Linha.Margem_Superior)
             Margem_Inferior = CInt(Controlador_Layout.Linha.Margem_Inferior)

@@ -86,7 +86,7 @@ Public Class UC_Contagem_Produtos
         Else
             ' Only Mercadorias and Composicao counts are accepted here. Any other type is refused,
             ' not just Lote and Série.
-            If Not {Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Mercadorias), Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Composicao)}.Contains(Tela_Pai.Controlador_Contagem.Linha.Tipo_Produtos) Then
+            If Not New String() {Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Mercadorias), Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Composicao)}.Contains(Tela_Pai.Controlador_Contagem.Linha.Tipo_Produtos) Then
 
                 Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si,
                    "Atenção", "Esta opção não esta disponível para contagem do tipo Lote ou Série.", Nothing, Nothing, False, "", S9_Funcoes.Tamanhos_Dialogo_Modal.Pequeno, Nothing, B_Colocar_Zero_Nao_Digitados)
