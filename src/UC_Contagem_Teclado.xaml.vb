@@ -161,7 +161,7 @@ Public Class UC_Contagem_Teclado
     End Sub
 
     Private Sub B_Ler_Arquivo_Contagem_Click(sender As Object, e As RoutedEventArgs) Handles B_Ler_Arquivo_Contagem.Click
-        Dim itens_validados() As Object = {Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Normal), _
+        Dim itens_validados() As String = {Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Normal), _
                                            Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Grade)}
 
         ' The file reader accepts only Normal and Grade count lines. Contains compares with
