@@ -136,7 +136,7 @@ Public Class InitialStockScreen
 
     Private Sub B_Voltar_Click() Handles B_Voltar_Estoque_Inicial.Click
 
-        Dim Arr_Tipos() = { _
+        Dim Arr_Tipos() As String = { _
             Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Servico), _
             Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Servico_Mercadorias_Terceiros) _
             }
