@@ -1,4 +1,5 @@
 Imports S9_Ambiente.Enumerador
+Imports S9_Classe_Dados
 Imports S9_Classes
 Imports Xunit
 
@@ -23,6 +24,23 @@ Public Class Operacoes_Testes
         Assert.Equal("", Classe_Operacoes.Erro_Movimentacao(Tipos_Operacao.Saida, Venda, True, True))
         Assert.Equal("Entrada_Estoque", Classe_Operacoes.Erro_Movimentacao(Tipos_Operacao.Entrada, Pedido_Compra, False, True))
         Assert.Equal("", Classe_Operacoes.Erro_Movimentacao(Tipos_Operacao.Entrada, Pedido_Compra, True, False))
+    End Sub
+
+    <Fact>
+    Public Sub Tipo_marcado_no_filtro_de_saida_deixa_na_busca_so_as_operacoes_desse_tipo()
+        ' The settings are built without reading the database: an exit filter with an empty settings list.
+        Dim Filtro = DirectCast(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Classe_Configuracoes_Filtros_Operacoes)), Classe_Configuracoes_Filtros_Operacoes)
+        Filtro.Inicia_Lista_Nao_Editavel(Of Configuracoes_Filtros)()
+        Dim Operacoes_Saida = {New Operacoes With {.Ordem = 1, .Tipo = "VND"}, New Operacoes With {.Ordem = 2, .Tipo = "2"}, New Operacoes With {.Ordem = 3, .Tipo = "TRS"}}.AsQueryable()
+
+        Filtro.Tipo_Todas = False
+        Filtro.Tipo_Operacao_Venda = True
+        Filtro.Tipo_Operacao_Transferencia = True
+        Filtro.Tipo_Operacao_Transferencia = False
+
+        Assert.True(Filtro.Tipo_Operacao_Venda)
+        Assert.False(Filtro.Tipo_Operacao_Transferencia)
+        Assert.Equal({1}, Filtro.Filtrar(Operacoes_Saida, "").Select(Function(O) O.Ordem).ToArray())
     End Sub
 
 End Class
