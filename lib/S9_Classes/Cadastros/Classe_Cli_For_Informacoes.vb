@@ -271,8 +271,8 @@ Public Class Classe_Cli_For_Informacoes
             If Renegociadas Then Consulta = Consulta.Where(Function(C) If(C.Ordem_Renegociado_Agrupado, 0) <> 0)
         End If
         If Parcela OrElse Cartao OrElse Cheque Then
-            Dim Cartoes = {Tipos_Conta.Cart_o_de_Cr_dito, Tipos_Conta.Cart_o_de_D_bito, Tipos_Conta.Cart_o_de_Conv_nio, Tipos_Conta.Cartoes}.Select(Function(T) Classe_Financeiro_Contas_Filtros_v2.Codigo(T)).ToList()
-            Dim Cheques = {Tipos_Conta.Cheque, Tipos_Conta.Cheque_Pre, Tipos_Conta.Cheque_A_Vista, Tipos_Conta.Cheque_Prazo}.Select(Function(T) Classe_Financeiro_Contas_Filtros_v2.Codigo(T)).ToList()
+            Dim Cartoes = Classe_Financeiro_Contas_Filtros_v2.Codigos_Cartao()
+            Dim Cheques = Classe_Financeiro_Contas_Filtros_v2.Codigos_Cheque()
             Consulta = Consulta.Where(Function(C) (Cartao AndAlso Cartoes.Contains(C.Tipo)) OrElse (Cheque AndAlso Cheques.Contains(C.Tipo)) OrElse
                                           (Parcela AndAlso Not Cartoes.Contains(C.Tipo) AndAlso Not Cheques.Contains(C.Tipo)))
         End If

@@ -155,6 +155,16 @@ Public Class Classe_Financeiro_Contas_Filtros_v2
         Return CStr(Ex_Enumeradores.Ler_Codigo([Enum]))
     End Function
 
+    ''' <summary>The codes (Tipo) of the cheque kinds of account: cheque, pre-dated, on sight and on term.</summary>
+    Public Shared Function Codigos_Cheque() As List(Of String)
+        Return {Tipos_Conta.Cheque, Tipos_Conta.Cheque_Pre, Tipos_Conta.Cheque_A_Vista, Tipos_Conta.Cheque_Prazo}.Select(Function(T) Codigo(T)).ToList()
+    End Function
+
+    ''' <summary>The codes (Tipo) of the card kinds of account: credit, debit and agreement cards, and Cartoes.</summary>
+    Public Shared Function Codigos_Cartao() As List(Of String)
+        Return {Tipos_Conta.Cart_o_de_Cr_dito, Tipos_Conta.Cart_o_de_D_bito, Tipos_Conta.Cart_o_de_Conv_nio, Tipos_Conta.Cartoes}.Select(Function(T) Codigo(T)).ToList()
+    End Function
+
     ''' <summary>The codes (Tipo) of the kinds of account ticked.</summary>
     Public Function Tipos_Marcados() As List(Of String)
         Dim Tipos As New List(Of String)

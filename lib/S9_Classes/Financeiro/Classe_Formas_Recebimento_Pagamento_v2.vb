@@ -665,8 +665,8 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
             _Multa = Registro.Multa
             _Desconto = Registro.Desconto
             _Ajuste = Registro.Ajuste
-            Dim Cheques = {Tipos_Conta.Cheque, Tipos_Conta.Cheque_Pre, Tipos_Conta.Cheque_A_Vista, Tipos_Conta.Cheque_Prazo}.Select(Function(T) Classe_Financeiro_Contas_Filtros_v2.Codigo(T)).ToList()
-            Dim Cartoes = {Tipos_Conta.Cart_o_de_Cr_dito, Tipos_Conta.Cart_o_de_D_bito, Tipos_Conta.Cart_o_de_Conv_nio, Tipos_Conta.Cartoes}.Select(Function(T) Classe_Financeiro_Contas_Filtros_v2.Codigo(T)).ToList()
+            Dim Cheques = Classe_Financeiro_Contas_Filtros_v2.Codigos_Cheque()
+            Dim Cartoes = Classe_Financeiro_Contas_Filtros_v2.Codigos_Cartao()
             Controlador_Cheques.Lista_Formas_Contas.Clear()
             Controlador_Cartoes.Lista_Formas_Contas.Clear()
             Controlador_Parcelamento.Lista_Formas_Contas.Clear()

@@ -54,12 +54,8 @@ Public Class Classe_Sangria_Caixa_v2
         End Get
     End Property
 
-    Private Shared Function Codigos(ParamArray Tipos As Tipos_Conta()) As List(Of String)
-        Return Tipos.Select(Function(T) Classe_Financeiro_Contas_Filtros_v2.Codigo(T)).ToList()
-    End Function
-
-    Private Shared ReadOnly Tipos_Cartao As List(Of String) = Codigos(Tipos_Conta.Cart_o_de_Cr_dito, Tipos_Conta.Cart_o_de_D_bito, Tipos_Conta.Cart_o_de_Conv_nio, Tipos_Conta.Cartoes)
-    Private Shared ReadOnly Tipos_Cheque As List(Of String) = Codigos(Tipos_Conta.Cheque, Tipos_Conta.Cheque_Pre, Tipos_Conta.Cheque_A_Vista, Tipos_Conta.Cheque_Prazo)
+    Private Shared ReadOnly Tipos_Cartao As List(Of String) = Classe_Financeiro_Contas_Filtros_v2.Codigos_Cartao()
+    Private Shared ReadOnly Tipos_Cheque As List(Of String) = Classe_Financeiro_Contas_Filtros_v2.Codigos_Cheque()
 
     Private Function Contas_Do_Caixa(Contexto As S9DbContext, Tipos As List(Of String)) As IQueryable(Of Financeiro_Contas)
         Dim Caixa = Ordem_Caixa

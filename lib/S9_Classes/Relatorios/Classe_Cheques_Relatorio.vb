@@ -57,7 +57,7 @@ Public Class Classe_Cheques_Relatorio
         Dim Erro As Exception = Nothing
         Try
             Dim Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber)
-            Dim Cheques = {Tipos_Conta.Cheque, Tipos_Conta.Cheque_Pre, Tipos_Conta.Cheque_A_Vista, Tipos_Conta.Cheque_Prazo}.Select(Function(T) Classe_Financeiro_Contas_Filtros_v2.Codigo(T)).ToList()
+            Dim Cheques = Classe_Financeiro_Contas_Filtros_v2.Codigos_Cheque()
             Dim Inicio = Data_Inicial.Value.Date, Fim = Data_Final.Value.Date.AddDays(1)
             Dim Filial = Chave_Filtro(Detalhe_Filial), Caixa = Chave_Filtro(Detalhe_Caixa), Vendedor = Chave_Filtro(Detalhe_Vendedor), Cliente = Chave_Filtro(Detalhe_Cli_For)
             Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)

@@ -153,7 +153,7 @@ Public Class Classe_Cli_For_Limite_Credito_Relatorio
         Dim Classe = Chave_Filtro(Detalhe_Classe_Cliente), Cliente = Chave_Filtro(Detalhe_Cliente)
         Dim Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber)
         Dim Aberto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
-        Dim Tipos_Cheque = {Tipos_Conta.Cheque, Tipos_Conta.Cheque_Pre, Tipos_Conta.Cheque_A_Vista, Tipos_Conta.Cheque_Prazo}.Select(Function(T) Classe_Financeiro_Contas_Filtros_v2.Codigo(T)).ToList()
+        Dim Tipos_Cheque = Classe_Financeiro_Contas_Filtros_v2.Codigos_Cheque()
         Dim Com_Inicio = Data_Inicio.HasValue, Com_Fim = Data_Fim.HasValue
         Dim Inicio = If(Data_Inicio, Date.Today).Date, Ate = If(Data_Fim, Date.Today).Date.AddDays(1)
 

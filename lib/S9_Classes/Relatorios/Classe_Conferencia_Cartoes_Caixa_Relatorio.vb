@@ -59,7 +59,7 @@ Public Class Classe_Conferencia_Cartoes_Caixa_Relatorio
 
     Private Shared ReadOnly Property Tipos_Cheque As List(Of String)
         Get
-            Return Codigos(Tipos_Conta.Cheque, Tipos_Conta.Cheque_Pre, Tipos_Conta.Cheque_A_Vista, Tipos_Conta.Cheque_Prazo)
+            Return Classe_Financeiro_Contas_Filtros_v2.Codigos_Cheque()
         End Get
     End Property
 

@@ -70,10 +70,6 @@ Public Class Classe_Fluxo_Caixa_Relatorio
     ''' <summary>The days read by the last Imprimir.</summary>
     Public Property Linhas As New List(Of Linha_Fluxo_Caixa)
 
-    Private Shared Function Codigos(ParamArray Tipos As Tipos_Conta()) As List(Of String)
-        Return Tipos.Select(Function(T) Classe_Financeiro_Contas_Filtros_v2.Codigo(T)).ToList()
-    End Function
-
     ''' <summary>A branch code that finds no branch is refused; the dates and kind required; the Corporate options only there.</summary>
     Public Sub Validar()
         If Chave_Filtro(_Detalhe_Filial) = 0 AndAlso Convert.ToString(_Detalhe_Filial.Valor_Chave).Trim() <> "" Then Throw New Campo_Incorreto("Filial Acesso", "Filial não encontrada.")
@@ -107,8 +103,8 @@ Public Class Classe_Fluxo_Caixa_Relatorio
     Public Function Montar_Fluxo(Lista As IEnumerable(Of Financeiro_Contas), Feriados As IEnumerable(Of Date),
                                  Optional Nomes As IDictionary(Of Integer, String) = Nothing) As List(Of Linha_Fluxo_Caixa)
         Dim Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber)
-        Dim Tipos_Cartao = Codigos(Tipos_Conta.Cart_o_de_Cr_dito, Tipos_Conta.Cart_o_de_D_bito, Tipos_Conta.Cart_o_de_Conv_nio, Tipos_Conta.Cartoes)
-        Dim Tipos_Cheque = Codigos(Tipos_Conta.Cheque, Tipos_Conta.Cheque_Pre, Tipos_Conta.Cheque_A_Vista, Tipos_Conta.Cheque_Prazo)
+        Dim Tipos_Cartao = Classe_Financeiro_Contas_Filtros_v2.Codigos_Cartao()
+        Dim Tipos_Cheque = Classe_Financeiro_Contas_Filtros_v2.Codigos_Cheque()
         Dim Tipo_De = Function(C As Financeiro_Contas) If(Tipos_Cartao.Contains(C.Tipo), "Cartão", If(Tipos_Cheque.Contains(C.Tipo), "Cheque", "Conta"))
         Dim Marcadas = Lista.Where(Function(C) C.Data_Vencimento.HasValue AndAlso
                                                If(Tipo_De(C) = "Cartão", Cartoes, If(Tipo_De(C) = "Cheque", Cheques, Contas))).ToList()
