@@ -716,7 +716,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     ''' <summary>The exit of the branch with the sequence given whose stock is effected and payment is not (0 when none).</summary>
     Public Shared Function Movimento_Primario(Movimentos As IQueryable(Of View_Movimento_Pesquisa), Sequencia As Integer, Filial As Integer) As Integer
         Dim Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Saida))
-        Return Movimentos.Where(Function(M) M.Tipo_Operacao = Saida AndAlso M.Sequencia = Sequencia AndAlso M.Estoque_Efetivado AndAlso
+        Return Movimentos.Where(Function(M) M.Entrada_Saida = Saida AndAlso M.Sequencia = Sequencia AndAlso M.Estoque_Efetivado AndAlso
                                             Not M.Financeiro_Efetivado AndAlso Not M.Desefetivado AndAlso (Filial = 0 OrElse M.Ordem_Filial = Filial)).
             Select(Function(M) M.Ordem_Movimento).FirstOrDefault()
     End Function
