@@ -24,4 +24,10 @@ Public Class Fiscal_ECF_Testes
         Assert.Throws(Of ImpressoraFiscalException)(Function() Dados_Resposta_ECF.Ler({"Marca=Bematech"}))
     End Sub
 
+    <Fact>
+    Public Sub Parametros_Da_Impressora_Fiscal_Exigem_O_Caixa()
+        Dim Controlador As New Classe_Fiscal_Parametros_Fiscal With {.Linha = New S9_Classe_Dados.Parametros_Fiscal}
+        Assert.Equal("Caixa", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Controlador.Gravar_Linha()).Nome_Campo)
+    End Sub
+
 End Class
