@@ -34,4 +34,15 @@ Public Class SAT_Testes
         Troca.Validar()
     End Sub
 
+    <Fact>
+    Public Sub Teste_Fim_A_Fim_Le_Codigos_Data_E_Chave_Da_Resposta()
+        Dim Teste As New Classe_SAT_Teste_Fim_a_Fim
+        Teste.Ler_Resposta("123|09000|Emitido com sucesso|0000|Autorizado||20261219083015|000123|CFe35261211222333000181590000000000011234567890")
+        Assert.Equal("09000", Teste.Codigo_Mensagem_Retorno)
+        Assert.Equal("Autorizado", Teste.Mensagem_SEFAZ)
+        Assert.Equal("19/12/2026 08:30:15", Teste.Data)
+        Assert.Equal("CFe35261211222333000181590000000000011234567890", Teste.Chave_Consulta)
+        Assert.Contains("<CNPJ>11222333000181</CNPJ>", Classe_SAT_Teste_Fim_a_Fim.XML_Teste("", "11.222.333/0001-81", ""))
+    End Sub
+
 End Class
