@@ -115,7 +115,7 @@ Partial Public Class Tela_Rel_Comissoes_Por_Venda
         ' This reads the _Controlador field directly, which is non-Nothing only because the
         ' constructor already read Controlador. Any earlier access to the field would find
         ' Nothing.
-        _Controlador.Detalhe_Filial.Valor_Salvar = Ambiente.Filial_Atual.Instancia.Codigo
+        _Controlador.Detalhe_Filial.Valor_Salvar = Ambiente.Filial_Atual.Instancia.Ordem
 
         ' Focus is placed on the filial before Inicializacao runs.
         Text_Filial.Focus()
