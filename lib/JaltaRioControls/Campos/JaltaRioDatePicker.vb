@@ -13,6 +13,11 @@ Public Class JaltaRioDatePicker
     Private ReadOnly _Popup As New Popup With {.StaysOpen = False, .Placement = PlacementMode.Bottom}
     Private _Botao As ButtonBase
 
+    ''' <summary>Num campo de data, o Valor que as telas ligam é a data do campo.</summary>
+    Shared Sub New()
+        ValorProperty.OverrideMetadata(GetType(JaltaRioDatePicker), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Data_Mudou))
+    End Sub
+
     Public Sub New()
         _Popup.Child = _Calendario
         _Popup.PlacementTarget = Me
@@ -81,7 +86,7 @@ Public Class JaltaRioDatePicker
     Private Shared Sub Data_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
         Dim Campo As JaltaRioDatePicker = CType(d, JaltaRioDatePicker)
         Dim Nova As Date? = CType(e.NewValue, Date?)
-        For Each Outra As DependencyProperty In {Data_SelecionadaProperty, SelectedDateProperty, DataProperty}
+        For Each Outra As DependencyProperty In {Data_SelecionadaProperty, SelectedDateProperty, DataProperty, Data_Init_DateProperty, Data_Final_DateProperty, ValorProperty}
             If Outra IsNot e.Property AndAlso Not Nullable.Equals(CType(Campo.GetValue(Outra), Date?), Nova) Then Campo.SetCurrentValue(Outra, Nova)
         Next
         If e.Property IsNot Data_SelecionadaProperty Then Return
@@ -177,7 +182,7 @@ Public Class JaltaRioDatePicker
     #Region "Propriedades das telas"
     ' Valores que as telas definem no XAML; os estilos e modelos do controle os leem.
 
-    Public Shared ReadOnly Data_Init_DateProperty As DependencyProperty = DependencyProperty.Register("Data_Init_Date", GetType(Object), GetType(JaltaRioDatePicker))
+    Public Shared ReadOnly Data_Init_DateProperty As DependencyProperty = DependencyProperty.Register("Data_Init_Date", GetType(Object), GetType(JaltaRioDatePicker), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Data_Mudou))
     Public Property Data_Init_Date As Object
         Get
             Return CType(GetValue(Data_Init_DateProperty), Object)
@@ -187,7 +192,7 @@ Public Class JaltaRioDatePicker
         End Set
     End Property
 
-    Public Shared ReadOnly Data_Final_DateProperty As DependencyProperty = DependencyProperty.Register("Data_Final_Date", GetType(Object), GetType(JaltaRioDatePicker))
+    Public Shared ReadOnly Data_Final_DateProperty As DependencyProperty = DependencyProperty.Register("Data_Final_Date", GetType(Object), GetType(JaltaRioDatePicker), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Data_Mudou))
     Public Property Data_Final_Date As Object
         Get
             Return CType(GetValue(Data_Final_DateProperty), Object)
