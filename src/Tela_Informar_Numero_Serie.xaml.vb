@@ -106,6 +106,7 @@ Public Class Tela_Informar_Numero_Serie
 
             ' The last two flags are always opposite, both taken from Executando_Fiscal. A
             ' failure here skips the logging and the swap below.
+            Controlador.Linha.Numero_Serie_Completo = Serie1.Text & Serie2.Text & Serie3.Text
             Controlador.Gravar_Linha(False, Ambiente.Fiscal.Geral.Executando_Fiscal, Not Ambiente.Fiscal.Geral.Executando_Fiscal)
 
             Funcoes_Util_Dados.Gravar_Log(Funcoes_Util_Dados.Modulo_Log.Tela, Me.Tela_Enum,

@@ -140,6 +140,7 @@ Partial Public Class Tela_Liberacao_Por_Filial : Inherits JaltaRioTela_Acoplavel
         Else
 
             Dim Liberacao_Completa As String = (Liberacao1.Text & Liberacao2.Text & Liberacao3.Text.Replace("/", "") & Liberacao4.Text).ToUpper
+            Controlador.Liberacao = Liberacao_Completa
             DataContext.Criar_BackUp()
 
             'Passando pela data de validade
