@@ -154,6 +154,7 @@ Public Class JaltaRioComboBox
         MyBase.OnSelectionChanged(e)
         If Not Equals(Valor, SelectedValue) Then SetCurrentValue(ValorProperty, SelectedValue)
         If Not Equals(Selected_Value, SelectedValue) Then SetCurrentValue(Selected_ValueProperty, SelectedValue)
+        If Not Equals(SelectedValue_Field, SelectedValue) Then SetCurrentValue(SelectedValue_FieldProperty, SelectedValue)
         If SelectedItem IsNot Nothing AndAlso Mensagem_Erro <> "" Then Mensagem_Erro = ""
     End Sub
 
@@ -2287,7 +2288,7 @@ Public Class JaltaRioComboBox
         End Set
     End Property
 
-    Public Shared ReadOnly SelectedValue_FieldProperty As DependencyProperty = DependencyProperty.Register("SelectedValue_Field", GetType(Object), GetType(JaltaRioComboBox))
+    Public Shared ReadOnly SelectedValue_FieldProperty As DependencyProperty = DependencyProperty.Register("SelectedValue_Field", GetType(Object), GetType(JaltaRioComboBox), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Valor_Mudou))
     Public Property SelectedValue_Field As Object
         Get
             Return CType(GetValue(SelectedValue_FieldProperty), Object)
@@ -2297,7 +2298,7 @@ Public Class JaltaRioComboBox
         End Set
     End Property
 
-    Public Shared ReadOnly ValueMemberProperty As DependencyProperty = DependencyProperty.Register("ValueMember", GetType(String), GetType(JaltaRioComboBox))
+    Public Shared ReadOnly ValueMemberProperty As DependencyProperty = DependencyProperty.Register("ValueMember", GetType(String), GetType(JaltaRioComboBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioComboBox).SelectedValuePath = CStr(e.NewValue)))
     Public Property ValueMember As String
         Get
             Return CType(GetValue(ValueMemberProperty), String)
@@ -2307,7 +2308,7 @@ Public Class JaltaRioComboBox
         End Set
     End Property
 
-    Public Shared ReadOnly DisplayMemberProperty As DependencyProperty = DependencyProperty.Register("DisplayMember", GetType(String), GetType(JaltaRioComboBox))
+    Public Shared ReadOnly DisplayMemberProperty As DependencyProperty = DependencyProperty.Register("DisplayMember", GetType(String), GetType(JaltaRioComboBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioComboBox).DisplayMemberPath = CStr(e.NewValue)))
     Public Property DisplayMember As String
         Get
             Return CType(GetValue(DisplayMemberProperty), String)

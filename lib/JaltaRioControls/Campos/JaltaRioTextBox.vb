@@ -302,6 +302,7 @@ Public Class JaltaRioTextBox
             End If
         End If
         MyBase.OnTextChanged(e)
+        If Convert.ToString(Text_Field) <> Text Then SetCurrentValue(Text_FieldProperty, Text)
         ' A caixa de busca pesquisa sozinha 7 segundos depois da última tecla.
         If IsKeyboardFocusWithin AndAlso String.Equals(Convert.ToString(GetValue(Estilo_JaltaRioTextBoxProperty)), "Busca", StringComparison.OrdinalIgnoreCase) Then Reseta_7_Segundos()
         If IsKeyboardFocusWithin AndAlso (Mensagem_Erro <> "" OrElse Mensagem_Atencao <> "") Then
@@ -5422,7 +5423,7 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly Text_FieldProperty As DependencyProperty = DependencyProperty.Register("Text_Field", GetType(Object), GetType(JaltaRioTextBox))
+    Public Shared ReadOnly Text_FieldProperty As DependencyProperty = DependencyProperty.Register("Text_Field", GetType(Object), GetType(JaltaRioTextBox), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, Sub(d, e) If CType(d, TextBox).Text <> Convert.ToString(e.NewValue) Then CType(d, TextBox).Text = Convert.ToString(e.NewValue)))
     Public Property Text_Field As Object
         Get
             Return CType(GetValue(Text_FieldProperty), Object)
