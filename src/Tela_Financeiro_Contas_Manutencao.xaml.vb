@@ -358,6 +358,7 @@ Partial Public Class AccountEntryScreen
         ' the load are ignored.
         _Aguardar_Terminio_Escolha_Conta = True
 
+        Editar_Item_Lista()
         Carregar_Informacoes_Cobranca()
 
         _Aguardar_Terminio_Escolha_Conta = False
