@@ -72,8 +72,10 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
         If Ambiente.Filial_Atual.Instancia IsNot Nothing Then Conta.Ordem_Filial = CInt(Ambiente.Filial_Atual.Instancia.Ordem)
     End Sub
 
-    ''' <summary>Puts the screen's default account (Detalhe_Plano_Contas3_RecDesp of the settings) on the account being typed.</summary>
+    ''' <summary>Reads the screen's stored settings (when there is a database) and puts its default account
+    ''' (Detalhe_Plano_Contas3_RecDesp of the settings) on the account being typed.</summary>
     Public Sub Carregar_Dados_Padrao()
+        If Not String.IsNullOrWhiteSpace(Ambiente.Banco_Dados.Conexao_Shop9) Then Configuracoes.Carregar_Configuracoes_Anteriores()
         If Configuracoes.Detalhe_Plano_Contas3_RecDesp.Valor_Salvar IsNot Nothing AndAlso Val(Configuracoes.Detalhe_Plano_Contas3_RecDesp.Valor_Salvar) <> 0 Then
             Detalhe_Plano_Contas3.Valor_Salvar = Configuracoes.Detalhe_Plano_Contas3_RecDesp.Valor_Salvar
         End If

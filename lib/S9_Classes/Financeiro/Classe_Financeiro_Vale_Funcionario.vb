@@ -28,6 +28,7 @@ Public Class Classe_Financeiro_Vale_Funcionario
     Public Sub New()
         MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
         AddHandler Detalhe_Funcionario.Valor_SalvarChanged, Sub() RaiseEvent Alterou_Funcionario()
+        If Not String.IsNullOrWhiteSpace(Ambiente.Banco_Dados.Conexao_Shop9) Then Controlador_Configuracao.Carregar_Configuracoes_Anteriores()
     End Sub
 
     ''' <summary>The vouchers chosen in the list (to settle).</summary>
