@@ -292,7 +292,7 @@ Public Class Tela_Movimento_Prod_Serv_Fracionamento : Inherits JaltaRioControls.
     ''' Async Sub cannot be awaited by callers, so every exception must be caught here. Both catches
     ''' hide the spinner if it was started.
     ''' </summary>
-    Public Async Sub Fracionar()
+    Public Async Sub Fracionar() Handles Button_Fracionar.Click
         Try
             ' True means the split was started. The spinner is then hidden in
             ' _Controlador_Concluido.
