@@ -95,4 +95,14 @@ Public Class NFe_Testes
         End Try
     End Sub
 
+    <Fact>
+    Public Sub Carta_De_Correcao_Pede_De_15_A_1000_Caracteres()
+        Dim Evento As New NFe_Eventos With {.Chave_NFe = "35240112345678000195550010000001231000001234", .Texto = "curta demais"}
+        Assert.Equal("Correção", Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Incorreto)(Sub() Classe_NFe_Eventos.Validar_Evento(Evento, Tipo_Evento.Correcao, "")).Nome_Campo)
+        Evento.Texto = New String("x"c, 1001)
+        Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Tamanho_String_Maior_Que_Permitido)(Sub() Classe_NFe_Eventos.Validar_Evento(Evento, Tipo_Evento.Correcao, ""))
+        Evento.Texto = "Endereco de entrega correto: Rua B, 10"
+        Classe_NFe_Eventos.Validar_Evento(Evento, Tipo_Evento.Correcao, "")
+    End Sub
+
 End Class
