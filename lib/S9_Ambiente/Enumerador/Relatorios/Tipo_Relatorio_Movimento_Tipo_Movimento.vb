@@ -3,8 +3,8 @@ Namespace Enumerador.Relatorios
     Public Enum Tipo_Relatorio_Movimento_Tipo_Movimento
         Entrada
         Entrada_Normal
-        Rel_Entradas
-        Saida
+        Rel_Entradas = Entrada
+        Saida = 3
     End Enum
 
 End Namespace
