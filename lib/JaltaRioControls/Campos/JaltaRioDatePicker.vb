@@ -81,7 +81,7 @@ Public Class JaltaRioDatePicker
     Private Shared Sub Data_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
         Dim Campo As JaltaRioDatePicker = CType(d, JaltaRioDatePicker)
         Dim Nova As Date? = CType(e.NewValue, Date?)
-        For Each Outra As DependencyProperty In {Data_SelecionadaProperty, SelectedDateProperty, DataProperty}
+        For Each Outra As DependencyProperty In {Data_SelecionadaProperty, SelectedDateProperty, DataProperty, DateTimeProperty}
             If Outra IsNot e.Property AndAlso Not Nullable.Equals(CType(Campo.GetValue(Outra), Date?), Nova) Then Campo.SetCurrentValue(Outra, Nova)
         Next
         If e.Property IsNot Data_SelecionadaProperty Then Return
@@ -687,7 +687,7 @@ Public Class JaltaRioDatePicker
         End Set
     End Property
 
-    Public Shared ReadOnly DateTimeProperty As DependencyProperty = DependencyProperty.Register("DateTime", GetType(Object), GetType(JaltaRioDatePicker))
+    Public Shared ReadOnly DateTimeProperty As DependencyProperty = DependencyProperty.Register("DateTime", GetType(Object), GetType(JaltaRioDatePicker), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Data_Mudou))
     Public Property DateTime As Object
         Get
             Return CType(GetValue(DateTimeProperty), Object)

@@ -3462,7 +3462,7 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly Relacao_DetailProperty As DependencyProperty = DependencyProperty.Register("Relacao_Detail", GetType(Object), GetType(JaltaRioTextBox))
+    Public Shared ReadOnly Relacao_DetailProperty As DependencyProperty = DependencyProperty.Register("Relacao_Detail", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, AddressOf Detalhes_Sub_Tabela_Mudou))
     Public Property Relacao_Detail As Object
         Get
             Return CType(GetValue(Relacao_DetailProperty), Object)
@@ -4532,7 +4532,7 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly DetalhesProperty As DependencyProperty = DependencyProperty.Register("Detalhes", GetType(Object), GetType(JaltaRioTextBox))
+    Public Shared ReadOnly DetalhesProperty As DependencyProperty = DependencyProperty.Register("Detalhes", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, AddressOf Detalhes_Sub_Tabela_Mudou))
     Public Property Detalhes As Object
         Get
             Return CType(GetValue(DetalhesProperty), Object)
