@@ -256,14 +256,29 @@ Public Module Funcoes
 
     ''' <summary>Menu helpers.</summary>
     Public Class Menus
-        ''' <summary>Name of the menu item a click came from (the item itself or the one holding the clicked part).</summary>
+        ''' <summary>The key, in capitals, of the menu item a click came from (the item itself or the one holding the
+        ''' clicked part): the item's Tag, else its name, else the Tag or name of the element its header is (an item
+        ''' written as a TextBlock "Menu_Configurar_Tela" gives "MENU_CONFIGURAR_TELA").</summary>
         Public Shared Function Retorna_Menu_Clicado(Origem As Object) As String
             Dim Atual As DependencyObject = TryCast(Origem, DependencyObject)
             While Atual IsNot Nothing
-                If TypeOf Atual Is MenuItem Then Return DirectCast(Atual, MenuItem).Name
+                If TypeOf Atual Is MenuItem Then
+                    Dim Item = DirectCast(Atual, MenuItem)
+                    Dim Cabecalho = TryCast(Item.Header, FrameworkElement)
+                    Return Chave_Menu(Item.Tag, Item.Name, If(Cabecalho Is Nothing, Nothing, Cabecalho.Tag), If(Cabecalho Is Nothing, Nothing, Cabecalho.Name))
+                End If
                 Atual = If(TypeOf Atual Is Visual, VisualTreeHelper.GetParent(Atual), LogicalTreeHelper.GetParent(Atual))
             End While
-            Return If(TypeOf Origem Is FrameworkElement, DirectCast(Origem, FrameworkElement).Name, "")
+            Dim Elemento = TryCast(Origem, FrameworkElement)
+            Return If(Elemento Is Nothing, "", Chave_Menu(Elemento.Tag, Elemento.Name))
+        End Function
+
+        ''' <summary>The first of the values that is a text not empty, in capitals ("" when none is).</summary>
+        Private Shared Function Chave_Menu(ParamArray Valores As Object()) As String
+            For Each Valor In Valores
+                If TypeOf Valor Is String AndAlso CStr(Valor) <> "" Then Return CStr(Valor).ToUpper()
+            Next
+            Return ""
         End Function
     End Class
 
