@@ -45,4 +45,16 @@ Public Class Recibos_Testes
         Assert.Contains("60,00", Recibo.Linhas_Recibo(1))
     End Sub
 
+    <Fact>
+    Public Sub Busca_De_Recibos_Pelo_Periodo_De_Emissao_Ou_Pelo_Numero()
+        Dim Lista = {New Recibos With {.Ordem = 1, .Data_Recibo = #3/1/2026 10:00:00 AM#},
+                     New Recibos With {.Ordem = 2, .Data_Recibo = #3/5/2026 6:30:00 PM#},
+                     New Recibos With {.Ordem = 3, .Data_Recibo = #3/6/2026#}}.AsQueryable()
+        Dim Filtro As New Classe_Financeiro_Recibos_Filtro With {.Data_Inicial = #3/2/2026#, .Data_Final = #3/5/2026#}
+        Assert.Equal({2}, Filtro.Aplicar(Lista).Select(Function(R) R.Ordem).ToArray())
+
+        Filtro.Numero = 3
+        Assert.Equal({3}, Filtro.Aplicar(Lista).Select(Function(R) R.Ordem).ToArray())
+    End Sub
+
 End Class
