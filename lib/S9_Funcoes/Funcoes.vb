@@ -257,7 +257,7 @@ Public Module Funcoes
     ''' <summary>Menu helpers.</summary>
     Public Class Menus
         ''' <summary>The key, in capitals, of the menu item a click came from (the item itself or the one holding the
-        ''' clicked part): the item's Tag, else its name, else the Tag or name of the element its header is (an item
+        ''' clicked part): the item's name, else its Tag, else the name or Tag of the element its header is (an item
         ''' written as a TextBlock "Menu_Configurar_Tela" gives "MENU_CONFIGURAR_TELA").</summary>
         Public Shared Function Retorna_Menu_Clicado(Origem As Object) As String
             Dim Atual As DependencyObject = TryCast(Origem, DependencyObject)
@@ -265,12 +265,12 @@ Public Module Funcoes
                 If TypeOf Atual Is MenuItem Then
                     Dim Item = DirectCast(Atual, MenuItem)
                     Dim Cabecalho = TryCast(Item.Header, FrameworkElement)
-                    Return Chave_Menu(Item.Tag, Item.Name, If(Cabecalho Is Nothing, Nothing, Cabecalho.Tag), If(Cabecalho Is Nothing, Nothing, Cabecalho.Name))
+                    Return Chave_Menu(Item.Name, Item.Tag, If(Cabecalho Is Nothing, Nothing, Cabecalho.Name), If(Cabecalho Is Nothing, Nothing, Cabecalho.Tag))
                 End If
                 Atual = If(TypeOf Atual Is Visual, VisualTreeHelper.GetParent(Atual), LogicalTreeHelper.GetParent(Atual))
             End While
             Dim Elemento = TryCast(Origem, FrameworkElement)
-            Return If(Elemento Is Nothing, "", Chave_Menu(Elemento.Tag, Elemento.Name))
+            Return If(Elemento Is Nothing, "", Chave_Menu(Elemento.Name, Elemento.Tag))
         End Function
 
         ''' <summary>The first of the values that is a text not empty, in capitals ("" when none is).</summary>
