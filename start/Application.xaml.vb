@@ -36,6 +36,7 @@ Class Application
         Ambiente.Banco_Dados.Conexao_Shop9 = If(Configuracoes("Conexao"), "")
         Ambiente.Banco_Dados.Conexao_Shop9_Offline = If(Configuracoes("Conexao_Offline"), "")
         Ambiente.Banco_Dados.Conexao_Shop9_CEP = If(Configuracoes("Conexao_CEP"), "")
+        Ambiente.Banco_Dados.Conexao_Shop8 = If(Configuracoes("Conexao_Anterior"), "")
         Ambiente.Banco_Dados.Caminho_ArqID = If(Configuracoes("Caminho_ArqID"), "")
         Ambiente.Banco_Dados.Base_OffLine = False
         Ambiente.Sistema.StartUpPath = AppDomain.CurrentDomain.BaseDirectory
