@@ -132,7 +132,7 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Movimento, "Receber Transferência entre Filiais", "Transferencia_Filiais", Function() New ReceberTransferenciaFiliaisTela)
         Entrada(Menu_Principal.Movimento, "NF-e Complementar: Enviar Várias", "NFe_Enviar_Varias", Function() New Tela_NFe_Complementar_Enviar_Varias)
         Entrada(Menu_Principal.Movimento, "Despacho de Entregas", "Fretes", Function() New DispatchScreen)
-        Entrada(Menu_Principal.Movimento, "Entregas por Fretes Próprios - Busca", "Fretes", Function() New Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Frete, S9_Classe_Dados.View_Frete_Proprio_Busca, S9_Classes.Classe_Frete_Transporte_Proprio, DeliveryScreen)("Entregas por Fretes Próprios - Busca", {"Busca_Simples_Frete"}, "", "", "Nome", New UC_Frete_Busca_Filtro_Transporte_Proprio))
+        Entrada(Menu_Principal.Movimento, "Entregas por Fretes Próprios - Busca", "Fretes", Function() New Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Frete, S9_Classe_Dados.View_Frete_Proprio_Busca, S9_Classes.Classe_Frete_Transporte_Proprio, DeliveryScreen)("Entregas por Fretes Próprios - Busca", {"Busca_Simples_Frete"}, "", "", "Nome", New UC_Entrega_Filtro))
         Entrada(Menu_Principal.Movimento, "Expedição", "Expedicao", Function() New DockedScreen2)
         Entrada(Menu_Principal.Movimento, "Nota ao Consumidor", "Saidas", Function() New Tela_Movimento_Saida_Nota_Ao_Consumidor)
         Entrada(Menu_Principal.Movimento, "Saídas em Aberto", "Saidas", Function() New UC_Movimentos_Pendentes_Sair)
