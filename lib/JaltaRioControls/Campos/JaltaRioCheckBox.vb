@@ -115,6 +115,7 @@ Public Class JaltaRioCheckBox
 
     Private Sub Guardar_Valor()
         If BindingOperations.GetBindingExpression(Me, Binding_Propriedade_DependenciaProperty) IsNot Nothing Then Binding_Propriedade_Dependencia = (IsChecked = True)
+        If BindingOperations.GetBindingExpression(Me, BindingProperty) IsNot Nothing Then SetCurrentValue(BindingProperty, IsChecked = True)
         If _Atualizando Then Return
         If BindingOperations.GetBindingExpression(Me, Valor_SalvarProperty) Is Nothing AndAlso Valor_Salvar Is Nothing Then Return
         _Atualizando = True
@@ -498,7 +499,9 @@ Public Class JaltaRioCheckBox
         End Set
     End Property
 
-    Public Shared ReadOnly BindingProperty As DependencyProperty = DependencyProperty.Register("Binding", GetType(Object), GetType(JaltaRioCheckBox))
+    ''' <summary>The value the box shows and edits (bound two-way), as Binding_Propriedade_Dependencia.</summary>
+    Public Shared ReadOnly BindingProperty As DependencyProperty = DependencyProperty.Register("Binding", GetType(Object), GetType(JaltaRioCheckBox),
+        New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, Sub(d, e) If e.NewValue IsNot Nothing Then CType(d, JaltaRioCheckBox).IsChecked = CBool(e.NewValue)))
     Public Property Binding As Object
         Get
             Return CType(GetValue(BindingProperty), Object)

@@ -327,6 +327,7 @@ Public Class JaltaRioTextBox
             End If
         End If
         If TypeOf Tipo Is Editores.Editor_Int32 Then Text = CType(Tipo, Editores.Editor_Int32).Formatar(Text)
+        If BindingOperations.GetBindingExpression(Me, BindingProperty) IsNot Nothing AndAlso Convert.ToString(Binding) <> Text Then SetCurrentValue(BindingProperty, If(Text = "", Nothing, Text))
         If (Campo_Obrigatorio OrElse Requerido) AndAlso String.IsNullOrWhiteSpace(Text) AndAlso Mensagem_Erro = "" Then
             Mensagem_Erro = Regras_Validacao.Mensagem_Campo_Obrigatorio(Titulo)
         End If
@@ -1944,7 +1945,9 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly BindingProperty As DependencyProperty = DependencyProperty.Register("Binding", GetType(Object), GetType(JaltaRioTextBox))
+    ''' <summary>The value the field shows and edits (bound two-way): it is shown as the text, and the text typed goes back when the field loses the focus.</summary>
+    Public Shared ReadOnly BindingProperty As DependencyProperty = DependencyProperty.Register("Binding", GetType(Object), GetType(JaltaRioTextBox),
+        New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, Sub(d, e) CType(d, JaltaRioTextBox).Text = Convert.ToString(e.NewValue)))
     Public Property Binding As Object
         Get
             Return CType(GetValue(BindingProperty), Object)
