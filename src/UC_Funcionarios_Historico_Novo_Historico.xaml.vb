@@ -34,6 +34,7 @@ Public Class UC_Funcionarios_Historico_Novo_Historico
 
         _Tela_Pai = Tela_Pai
         _Controlador = _Tela_Pai.Controlador.Controlador_Historico
+        Me.DataContext = _Controlador
 
     End Sub
 
