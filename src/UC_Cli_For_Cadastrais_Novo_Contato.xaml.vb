@@ -25,6 +25,13 @@ Partial Public Class NewContactControl
 
     Private _Controlador_Cli_For As Classe_Cli_For
 
+    ''' <summary>The customer/supplier controller whose contacts (Controlador_Contatos) the fields edit.</summary>
+    Public ReadOnly Property Controlador_Cli_For As Classe_Cli_For
+        Get
+            Return _Controlador_Cli_For
+        End Get
+    End Property
+
     Private _Tela_Espera As Espera_Circular
     Private WithEvents _Dlg_Erro As Dialogo
     Private _Objeto_Foco As Object
@@ -77,6 +84,7 @@ Partial Public Class NewContactControl
         Else
             _Controlador_Cli_For = Controlador
         End If
+        Me.DataContext = Me
 
         RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("Titulo_Tela"))
 
