@@ -160,6 +160,10 @@ Public Class JaltaRioSlider
         MyBase.OnPropertyChanged(e)
         If e.Property Is Direcao_SliderProperty Then
             TabStripPlacement = If(Direcao_Slider = Orientation.Vertical, Dock.Left, Dock.Top)
+        ElseIf e.Property Is HostProperty AndAlso SelectedItem IsNot Nothing Then
+            ' A tab selected before its host was known (Selecionada in XAML) shows its page once the host comes.
+            Dim Aba = TryCast(If(TryCast(SelectedItem, JaltaRioSliderItem), ItemContainerGenerator.ContainerFromItem(SelectedItem)), JaltaRioSliderItem)
+            If Aba IsNot Nothing Then Mostrar_Pagina(Aba)
         ElseIf e.Property Is TabNavigationProperty Then
             KeyboardNavigation.SetTabNavigation(Me, TabNavigation)
         ElseIf e.Property Is MostrarCabecalhoProperty OrElse e.Property Is Display_Menu_LateralProperty Then
@@ -182,6 +186,14 @@ Public Class JaltaRioSlider
             MyBase.FontSize = value
         End Set
     End Property
+
+    ''' <summary>The template of the tabs themselves (a ContentControl template showing the tab's caption), as one screen gives it.</summary>
+    Public Shadows Property ItemTemplate As ControlTemplate
+
+    Protected Overrides Sub PrepareContainerForItemOverride(element As DependencyObject, item As Object)
+        MyBase.PrepareContainerForItemOverride(element, item)
+        If ItemTemplate IsNot Nothing AndAlso TypeOf element Is Control Then DirectCast(element, Control).Template = ItemTemplate
+    End Sub
 
     Public Shared ReadOnly HostProperty As DependencyProperty = DependencyProperty.Register("Host", GetType(Object), GetType(JaltaRioSlider))
     Public Property Host As Object
