@@ -125,6 +125,8 @@ Public Class Tela_Funcionarios_Avisos
 
     Private Sub Tela_Funcionarios_Avisos_Loaded(sender As Object, e As System.Windows.RoutedEventArgs) Handles Me.Loaded
 
+        SetUpScreen()
+
     End Sub
 
 End Class
