@@ -57,7 +57,17 @@ Public Class Classe_Contagem_Estoque_Produtos
     End Property
 
     Public Property Lote As String = ""
-    Public Property Serie As String = ""
+    Private _Serie As String = ""
+    ''' <summary>The serial number the next count adds (the serial panel shows and edits it).</summary>
+    Public Property Serie As String
+        Get
+            Return _Serie
+        End Get
+        Set(value As String)
+            _Serie = value
+            Envia_Propriedade_Alterada("Serie")
+        End Set
+    End Property
     Public Property Data_Fabricacao As Date?
     Public Property Data_Validade As Date?
 
