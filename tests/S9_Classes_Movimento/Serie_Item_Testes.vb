@@ -19,4 +19,17 @@ Public Class Serie_Item_Testes
         Assert.Equal(4, Series.Linha.Ordem_Prod_Serv_Serie)
     End Sub
 
+    <Fact>
+    Public Sub Cada_Serie_Gravada_Fica_No_Item_E_A_Proxima_Comeca_Em_Branco()
+        Dim Series As New Classe_Movimento_Item_Serie(New Movimento_Item_Saida)
+
+        Series.Linha.Serie = "A1"
+        Series.Gravar_Linha()
+        Series.Linha.Serie = "A2"
+        Series.Gravar_Linha()
+
+        Assert.Equal({"A1", "A2"}, Series.Lista_Utilizados.Select(Function(L) L.Serie))
+        Assert.Null(Series.Linha.Serie)
+    End Sub
+
 End Class

@@ -6,6 +6,7 @@ Imports S9_Excecao.Excecoes.Validacao
 ''' entered; Gravar_Linha adds it to the item, which refuses the same serial number twice.
 ''' </summary>
 Public Class Classe_Movimento_Item_Serie
+    Inherits JaltaRio_Classe_Dados.BindableBase
 
     Private ReadOnly _Item As Movimento_Item
     Private _Linha As View_Movimento_Prod_Serv_Serie
@@ -16,6 +17,7 @@ Public Class Classe_Movimento_Item_Serie
         Dim Atual = Item.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Serie
         _Lista_Utilizados = If(TryCast(Atual, List(Of View_Movimento_Prod_Serv_Serie)), New List(Of View_Movimento_Prod_Serv_Serie)(If(Atual, New List(Of View_Movimento_Prod_Serv_Serie))))
         Item.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Serie = _Lista_Utilizados
+        Nova_Linha()
     End Sub
 
     ''' <summary>The serial numbers of the item.</summary>
@@ -30,13 +32,13 @@ Public Class Classe_Movimento_Item_Serie
             Return _Linha
         End Get
         Set(value As View_Movimento_Prod_Serv_Serie)
-            _Linha = value
+            SetProperty(_Linha, value)
         End Set
     End Property
 
     ''' <summary>Starts a new serial number of the item's product.</summary>
     Public Sub Nova_Linha()
-        _Linha = New View_Movimento_Prod_Serv_Serie With {.Ordem_Prod_Serv = If(_Item.Linha_Banco_Dados.Ordem_Prod_Serv, 0)}
+        Linha = New View_Movimento_Prod_Serv_Serie With {.Ordem_Prod_Serv = If(_Item.Linha_Banco_Dados.Ordem_Prod_Serv, 0)}
     End Sub
 
     ''' <summary>Whether the item already has the serial number.</summary>
@@ -77,7 +79,7 @@ Public Class Classe_Movimento_Item_Serie
         Return True
     End Function
 
-    ''' <summary>Adds the serial number being entered to the item.</summary>
+    ''' <summary>Adds the serial number being entered to the item and starts the next one.</summary>
     Public Sub Gravar_Linha()
         If _Linha Is Nothing OrElse String.IsNullOrWhiteSpace(_Linha.Serie) Then Throw New Campo_Obrigatorio_Branco("Serie")
         If _Lista_Utilizados.Contains(_Linha) Then Exit Sub
@@ -85,6 +87,7 @@ Public Class Classe_Movimento_Item_Serie
         If Verificar_Configuracao AndAlso _Linha.Ordem_Prod_Serv_Serie = 0 Then Throw New Campo_Incorreto("Serie", "A série " & _Linha.Serie & " não está disponível para este produto.")
         _Linha.Ordem_Movimento = _Item.Linha_Banco_Dados.Ordem_Movimento
         _Lista_Utilizados.Add(_Linha)
+        Nova_Linha()
     End Sub
 
     Public Sub Apagar_Serie(Linha As View_Movimento_Prod_Serv_Serie)
