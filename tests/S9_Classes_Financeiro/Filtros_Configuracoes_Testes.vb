@@ -18,7 +18,7 @@ Public Class Filtros_Configuracoes_Testes
         Assert.Equal(Itens_Filtro_Pesquisa.Conta_Bancaria, Filtros.Campo1)
         Assert.Equal(Itens_Filtro_Pesquisa.Banco, Filtros.Campo2)
         Assert.Equal(Itens_Filtro_Pesquisa.Cliente_Fornecedor, Filtros.Campo3)
-        Assert.DoesNotContain(Itens_Filtro_Pesquisa.Vendedor, Filtros.Campos)
+        Assert.DoesNotContain(Filtros.Campos, Function(C) C.Codigo = Itens_Filtro_Pesquisa.Vendedor)
     End Sub
 
 End Class

@@ -32,10 +32,10 @@ Public Class Classe_Financeiro_Contas_Filtros_Configuracoes_v2
         Guardar()
     End Sub
 
-    ''' <summary>The filter fields that may be chosen (all but those removed).</summary>
-    Public ReadOnly Property Campos As List(Of Itens_Filtro_Pesquisa)
+    ''' <summary>The filter fields that may be chosen (all but those removed): code and text, as the settings screen lists them.</summary>
+    Public ReadOnly Property Campos As List(Of Item_Lista)
         Get
-            Return [Enum].GetValues(GetType(Itens_Filtro_Pesquisa)).Cast(Of Itens_Filtro_Pesquisa)().Where(Function(C) Not Campos_Remover.Contains(C)).ToList()
+            Return Item_Lista.Do_Enum(GetType(Itens_Filtro_Pesquisa)).Where(Function(C) Not Campos_Remover.Contains(CType(C.Codigo, Itens_Filtro_Pesquisa))).ToList()
         End Get
     End Property
 
@@ -52,7 +52,7 @@ Public Class Classe_Financeiro_Contas_Filtros_Configuracoes_v2
     ''' place to the first field still offered and not chosen yet.
     ''' </summary>
     Public Sub Atualiza_Filtro_Pesquisa()
-        Dim Livres = Campos.Where(Function(C) C <> Campo1 AndAlso C <> Campo2 AndAlso C <> Campo3).ToList()
+        Dim Livres = Campos.Select(Function(C) CType(C.Codigo, Itens_Filtro_Pesquisa)).Where(Function(C) C <> Campo1 AndAlso C <> Campo2 AndAlso C <> Campo3).ToList()
         Dim Substituto = Function(Atual As Itens_Filtro_Pesquisa) As Itens_Filtro_Pesquisa
                              If Not Campos_Remover.Contains(Atual) OrElse Livres.Count = 0 Then Return Atual
                              Dim Novo = Livres(0)
@@ -96,30 +96,30 @@ Public Class Classe_Financeiro_Contas_Filtros_Configuracoes_v2
     End Property
 
     ''' <summary>The fields chosen, as the settings screen binds them.</summary>
-    Public Property Opcao_Campo_1 As Itens_Filtro_Pesquisa
+    Public Property Opcao_Campo_1 As Integer
         Get
             Return Campo1
         End Get
-        Set(value As Itens_Filtro_Pesquisa)
-            Campo1 = value
+        Set(value As Integer)
+            Campo1 = CType(value, Itens_Filtro_Pesquisa)
         End Set
     End Property
 
-    Public Property Opcao_Campo_2 As Itens_Filtro_Pesquisa
+    Public Property Opcao_Campo_2 As Integer
         Get
             Return Campo2
         End Get
-        Set(value As Itens_Filtro_Pesquisa)
-            Campo2 = value
+        Set(value As Integer)
+            Campo2 = CType(value, Itens_Filtro_Pesquisa)
         End Set
     End Property
 
-    Public Property Opcao_Campo_3 As Itens_Filtro_Pesquisa
+    Public Property Opcao_Campo_3 As Integer
         Get
             Return Campo3
         End Get
-        Set(value As Itens_Filtro_Pesquisa)
-            Campo3 = value
+        Set(value As Integer)
+            Campo3 = CType(value, Itens_Filtro_Pesquisa)
         End Set
     End Property
 
