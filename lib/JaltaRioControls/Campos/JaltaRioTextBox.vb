@@ -240,6 +240,14 @@ Public Class JaltaRioTextBox
         If _Proximo_Codigo IsNot Nothing Then AddHandler _Proximo_Codigo.Click, AddressOf Proximo_Codigo_Click
     End Sub
 
+    ''' <summary>Um campo com o Value ligado mostra e edita esse valor no próprio texto (o texto fica ligado ao Value).</summary>
+    Protected Overrides Sub OnInitialized(e As EventArgs)
+        MyBase.OnInitialized(e)
+        If BindingOperations.IsDataBound(Me, ValueProperty) AndAlso Not BindingOperations.IsDataBound(Me, TextProperty) Then
+            SetBinding(TextProperty, New Binding("Value") With {.Source = Me, .Mode = BindingMode.TwoWay, .UpdateSourceTrigger = UpdateSourceTrigger.PropertyChanged})
+        End If
+    End Sub
+
     Private Sub Lupa_Click(sender As Object, e As RoutedEventArgs)
         e.Handled = True
         Pesquisar()
