@@ -101,6 +101,17 @@ Public Class JaltaRioComboBox
         Lista.ItemsSource = JaltaRio_Funcoes.Ex_Enumeradores.Listar(Of Object)(Tipo)
     End Sub
 
+    ''' <summary>
+    ''' The entries of an enumerator list given in IEnum_ItemsSource (Enum_Combo: Codigo, Nome) are the entries
+    ''' offered, showing the name; the code is the SelectedValue.
+    ''' </summary>
+    Private Shared Sub IEnum_ItemsSource_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim Lista As JaltaRioComboBox = CType(d, JaltaRioComboBox)
+        If String.IsNullOrEmpty(Lista.DisplayMemberPath) Then Lista.DisplayMemberPath = "Nome"
+        If String.IsNullOrEmpty(Lista.SelectedValuePath) Then Lista.SelectedValuePath = "Codigo"
+        Lista.ItemsSource = TryCast(e.NewValue, System.Collections.IEnumerable)
+    End Sub
+
     ''' <summary>The entries given in Lista are the entries offered.</summary>
     Private Shared Sub Lista_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
         CType(d, JaltaRioComboBox).ItemsSource = TryCast(e.NewValue, System.Collections.IEnumerable)
@@ -2010,7 +2021,7 @@ Public Class JaltaRioComboBox
         End Set
     End Property
 
-    Public Shared ReadOnly IEnum_ItemsSourceProperty As DependencyProperty = DependencyProperty.Register("IEnum_ItemsSource", GetType(Object), GetType(JaltaRioComboBox))
+    Public Shared ReadOnly IEnum_ItemsSourceProperty As DependencyProperty = DependencyProperty.Register("IEnum_ItemsSource", GetType(Object), GetType(JaltaRioComboBox), New PropertyMetadata(Nothing, AddressOf IEnum_ItemsSource_Mudou))
     Public Property IEnum_ItemsSource As Object
         Get
             Return CType(GetValue(IEnum_ItemsSourceProperty), Object)
