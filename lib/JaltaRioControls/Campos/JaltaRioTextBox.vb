@@ -240,13 +240,20 @@ Public Class JaltaRioTextBox
         If _Proximo_Codigo IsNot Nothing Then AddHandler _Proximo_Codigo.Click, AddressOf Proximo_Codigo_Click
     End Sub
 
-    ''' <summary>Um campo com o Value ligado mostra e edita esse valor no próprio texto (o texto fica ligado ao Value).</summary>
+    ''' <summary>Um campo com o Value ligado mostra e edita esse valor (Propriedade_Value fica ligada ao Value).</summary>
     Protected Overrides Sub OnInitialized(e As EventArgs)
         MyBase.OnInitialized(e)
-        If BindingOperations.IsDataBound(Me, ValueProperty) AndAlso Not BindingOperations.IsDataBound(Me, TextProperty) Then
-            SetBinding(TextProperty, New Binding("Value") With {.Source = Me, .Mode = BindingMode.TwoWay, .UpdateSourceTrigger = UpdateSourceTrigger.PropertyChanged})
+        If BindingOperations.IsDataBound(Me, ValueProperty) AndAlso Not BindingOperations.IsDataBound(Me, Propriedade_Value) Then
+            SetBinding(Propriedade_Value, New Binding("Value") With {.Source = Me, .Mode = BindingMode.TwoWay, .UpdateSourceTrigger = UpdateSourceTrigger.PropertyChanged})
         End If
     End Sub
+
+    ''' <summary>A propriedade em que o campo mostra e edita o Value: o texto.</summary>
+    Protected Overridable ReadOnly Property Propriedade_Value As DependencyProperty
+        Get
+            Return TextProperty
+        End Get
+    End Property
 
     Private Sub Lupa_Click(sender As Object, e As RoutedEventArgs)
         e.Handled = True

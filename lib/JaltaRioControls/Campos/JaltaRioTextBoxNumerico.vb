@@ -117,6 +117,13 @@ Public Class JaltaRioTextBoxNumerico
         End Try
     End Sub
 
+    ''' <summary>No campo numérico o Value é o Valor.</summary>
+    Protected Overrides ReadOnly Property Propriedade_Value As DependencyProperty
+        Get
+            Return ValorProperty
+        End Get
+    End Property
+
     Protected Overrides Sub OnPreviewTextInput(e As TextCompositionEventArgs)
         If Not String.IsNullOrEmpty(e.Text) Then
             Dim Texto As String = e.Text
