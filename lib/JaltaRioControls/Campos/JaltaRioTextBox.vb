@@ -240,6 +240,21 @@ Public Class JaltaRioTextBox
         If _Proximo_Codigo IsNot Nothing Then AddHandler _Proximo_Codigo.Click, AddressOf Proximo_Codigo_Click
     End Sub
 
+    ''' <summary>A field whose Value is bound shows and edits that value (Propriedade_Value is bound to Value).</summary>
+    Protected Overrides Sub OnInitialized(e As EventArgs)
+        MyBase.OnInitialized(e)
+        If BindingOperations.IsDataBound(Me, ValueProperty) AndAlso Not BindingOperations.IsDataBound(Me, Propriedade_Value) Then
+            SetBinding(Propriedade_Value, New Binding("Value") With {.Source = Me, .Mode = BindingMode.TwoWay, .UpdateSourceTrigger = UpdateSourceTrigger.PropertyChanged})
+        End If
+    End Sub
+
+    ''' <summary>The property in which the field shows and edits its Value: the text.</summary>
+    Protected Overridable ReadOnly Property Propriedade_Value As DependencyProperty
+        Get
+            Return TextProperty
+        End Get
+    End Property
+
     Private Sub Lupa_Click(sender As Object, e As RoutedEventArgs)
         e.Handled = True
         Pesquisar()
