@@ -1831,7 +1831,7 @@ Public Class JaltaRioComboBox
 
     ''' <summary>The kind of list the box offers by itself: "Estado" lists the states (their abbreviations, the value chosen).</summary>
     Public Shared ReadOnly Tipo_ComboBoxProperty As DependencyProperty = DependencyProperty.Register("Tipo_ComboBox", GetType(String), GetType(JaltaRioComboBox),
-        New PropertyMetadata(Nothing, Sub(d, e) If String.Equals(CStr(e.NewValue), "Estado", StringComparison.OrdinalIgnoreCase) Then CType(d, JaltaRioComboBox).ItemsSource = "AC AL AM AP BA CE DF ES GO MA MG MS MT PA PB PE PI PR RJ RN RO RR RS SC SE SP TO".Split(" "c)))
+        New PropertyMetadata(Nothing, Sub(d, e) If String.Equals(CStr(e.NewValue), "Estado", StringComparison.OrdinalIgnoreCase) Then CType(d, JaltaRioComboBox).ItemsSource = S9_Ambiente.Ambiente.Estados_Brasil))
     Public Property Tipo_ComboBox As String
         Get
             Return CType(GetValue(Tipo_ComboBoxProperty), String)

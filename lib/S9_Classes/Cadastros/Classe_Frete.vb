@@ -13,8 +13,7 @@ Public MustInherit Class Classe_Frete
     Implements IClasse_Dados_Busca_Simples
 
     ''' <summary>The 27 states (UF) a freight has prices for.</summary>
-    Public Shared ReadOnly Estados_Brasil As String() = {"AC", "AL", "AM", "AP", "BA", "CE", "DF", "ES", "GO", "MA", "MG", "MS", "MT", "PA", "PB", "PE",
-                                                        "PI", "PR", "RJ", "RN", "RO", "RR", "RS", "SC", "SE", "SP", "TO"}
+    Public Shared ReadOnly Estados_Brasil As String() = S9_Ambiente.Ambiente.Estados_Brasil
 
     Private ReadOnly _Nome_Tela_Filtro As String
     Private ReadOnly _Usar_Filtro_Gravado As Boolean
