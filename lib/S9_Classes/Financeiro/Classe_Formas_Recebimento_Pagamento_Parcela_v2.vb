@@ -213,8 +213,24 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_v2
         Return Geradas
     End Function
 
+    Private _Ordem_Tabela_Preco As Integer
     ''' <summary>The price table whose payment plan the value may be divided by (Dividir_Pela_Tabela_Preco).</summary>
     Public Property Ordem_Tabela_Preco As Integer
+        Get
+            Return _Ordem_Tabela_Preco
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Tabela_Preco, value)
+            Envia_Propriedade_Alterada("Tabela_De_Preco_Habilitada")
+        End Set
+    End Property
+
+    ''' <summary>The division by the price table is offered only when a price table is given.</summary>
+    Public ReadOnly Property Tabela_De_Preco_Habilitada As System.Windows.Visibility
+        Get
+            Return If(Ordem_Tabela_Preco <> 0, System.Windows.Visibility.Visible, System.Windows.Visibility.Collapsed)
+        End Get
+    End Property
 
     ''' <summary>The payment plan of the price table Ordem_Tabela: its installments in order.</summary>
     Public Shared Function Plano_Tabela(Ordem_Tabela As Integer) As List(Of View_Configuracoes_Tabelas_Divisao)
