@@ -20,6 +20,12 @@ Public Class Classe_Financeiro_Recibos_Varias_Contas
     Public Property Data_Vencimento_Inicial As Date?
     Public Property Data_Vencimento_Final As Date?
     Public Property Tipo_Efetivacao As Efetivado_Opcoes = Efetivado_Opcoes.Efetivados
+    ''' <summary>The accounts a receipt may be made of (Tipo_Efetivacao): settled, open or both.</summary>
+    Public ReadOnly Property Itens_Origem_Recibo As Array
+        Get
+            Return [Enum].GetValues(GetType(Efetivado_Opcoes))
+        End Get
+    End Property
     Public Property Detalhar_Contas As Boolean = True
     ''' <summary>The customer's accounts still open (the receipt's balance line).</summary>
     Public Property Lista_Contas_Em_Aberto As List(Of Financeiro_Contas)
