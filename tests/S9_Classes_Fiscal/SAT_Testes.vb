@@ -22,6 +22,14 @@ Public Class SAT_Testes
     End Sub
 
     <Fact>
+    Public Sub Erros_Do_Envio_Sao_Os_Da_Resposta_Com_Erro_Do_SAT()
+        Dim SAT As New Classe_Movimento_SAT(Nothing)
+        Assert.Empty(SAT.Erros)
+        SAT.Retorno_SAT = New Classe_Movimento_SAT.Retorno With {.Codigo = "07001", .Mensagem = "Código de ativação inválido", .houveErro = True}
+        Assert.Equal({"07001 - Código de ativação inválido"}, SAT.Erros)
+    End Sub
+
+    <Fact>
     Public Sub Troca_Do_Codigo_De_Ativacao_Confere_Os_Codigos()
         Dim Troca As New Classe_SAT_Trocar_Codigo_Ativacao With {.Codigo_Ativacao = "12345678"}
         Assert.Equal("Novo Codigo", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Troca.Validar()).Nome_Campo)

@@ -31,6 +31,14 @@ Public Class Classe_Movimento_SAT
     ''' <summary>The last answer of the device.</summary>
     Public Property Retorno_SAT As New Retorno
 
+    ''' <summary>The errors found in the device's last answer (its code and message when it was an error), for the screen's list.</summary>
+    Public ReadOnly Property Erros As List(Of String)
+        Get
+            If Not Retorno_SAT.houveErro Then Return New List(Of String)
+            Return New List(Of String) From {Retorno_SAT.Codigo & " - " & Retorno_SAT.Mensagem}
+        End Get
+    End Property
+
     ''' <summary>An answer of the SAT device: its code and message, and whether it was an error.</summary>
     Public Class Retorno
         Public Property Codigo As String = ""
