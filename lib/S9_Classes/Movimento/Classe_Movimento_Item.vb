@@ -363,6 +363,8 @@ Public MustInherit Class Classe_Movimento_Item
         _Qtde_Original_Itens = _Lista.Count
         Linha = Nothing
         Envia_Propriedade_Alterada("Lista_Sem_Excluidos")
+        Envia_Propriedade_Alterada("Lista_Produtos_Sem_Excluidos")
+        Envia_Propriedade_Alterada("Lista_Servicos_Sem_Excluidos")
         Envia_Propriedade_Alterada("Lista_Tem_Registros")
     End Sub
 
@@ -372,6 +374,8 @@ Public MustInherit Class Classe_Movimento_Item
         _Qtde_Original_Itens = 0
         Linha = Nothing
         Envia_Propriedade_Alterada("Lista_Sem_Excluidos")
+        Envia_Propriedade_Alterada("Lista_Produtos_Sem_Excluidos")
+        Envia_Propriedade_Alterada("Lista_Servicos_Sem_Excluidos")
         Envia_Propriedade_Alterada("Lista_Tem_Registros")
     End Sub
 

@@ -194,7 +194,15 @@ Public Class Classe_Saida_Tela_Ordem_Servico
         Set(value As Integer)
             If Linha IsNot Nothing Then Linha.Ordem_Cli_For = value
             Envia_Propriedade_Alterada("Ordem_Cli_For")
+            Envia_Propriedade_Alterada("AlertaDebito")
         End Set
+    End Property
+
+    ''' <summary>Whether the order's customer has overdue receivables (counted when he was read), for the debt warning.</summary>
+    Public ReadOnly Property AlertaDebito As Boolean
+        Get
+            Return Controlador_Cli_For.Contas_Atrasadas > 0
+        End Get
     End Property
 
     Public Property Codigo_Cli_For As Long
