@@ -227,6 +227,26 @@ Public Class Prod_Serv
         End Set
     End Property
 
+    Private _Ind_Nota_Texto_Detalhado As String
+    Public Property Ind_Nota_Texto_Detalhado As String
+        Get
+            Return _Ind_Nota_Texto_Detalhado
+        End Get
+        Set(value As String)
+            SetProperty(_Ind_Nota_Texto_Detalhado, value)
+        End Set
+    End Property
+
+    Private _Ind_Ticket_Texto_Detalhado As String
+    Public Property Ind_Ticket_Texto_Detalhado As String
+        Get
+            Return _Ind_Ticket_Texto_Detalhado
+        End Get
+        Set(value As String)
+            SetProperty(_Ind_Ticket_Texto_Detalhado, value)
+        End Set
+    End Property
+
     Private _Preco_Faixa_Qtde As Boolean
     Public Property Preco_Faixa_Qtde As Boolean
         Get
