@@ -750,11 +750,11 @@ Public Class DocumentRegistrationScreen
         End If
     End Sub
 
-    Private Sub Menu_MouseEnter(ByVal sender As Object, e As RoutedEventArgs)
+    Private Sub Menu_MouseEnter(ByVal sender As Object, e As RoutedEventArgs) Handles Menu_Opcoes_Documentos.MouseEnter
         TXTextControl_Overlay.HideForm()
     End Sub
 
-    Private Sub Menu_MouseLeave(ByVal sender As Object, e As RoutedEventArgs)
+    Private Sub Menu_MouseLeave(ByVal sender As Object, e As RoutedEventArgs) Handles Menu_Opcoes_Documentos.MouseLeave
         TXTextControl_Overlay.ShowForm()
     End Sub
 

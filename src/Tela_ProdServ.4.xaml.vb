@@ -57,7 +57,9 @@ Partial Public Class Tela_ProdServ
         Continua = Sub(sender As Object, e As JaltaRio_Classe_Dados.Pesquisa_ConcluidaEventArgs)
 
                        RemoveHandler Controlador_Produtos.Pesquisa_Concluida, Continua
-
+                       ' The page arrived: the wait goes and the first product of the page is selected.
+                       Dim Contexto As New NextPageContext With {.Screen = Me, .LoadingSpinner = Continuar, .SearchDoneHandler = Continua}
+                       Contexto.OnSearchConcludedFirst(sender, e)
                    End Sub
 
         AddHandler Controlador_Produtos.Pesquisa_Concluida, Continua
@@ -88,7 +90,9 @@ Partial Public Class Tela_ProdServ
         Continua = Sub(sender As Object, e As JaltaRio_Classe_Dados.Pesquisa_ConcluidaEventArgs)
 
                        RemoveHandler Controlador_Produtos.Pesquisa_Concluida, Continua
-
+                       ' The page arrived: the wait goes and the last product of the page is selected.
+                       Dim Contexto As New PreviousPageContext With {.Screen = Me, .LoadingSpinner = Continuar, .SearchDoneHandler = Continua}
+                       Contexto.OnSearchConcludedLast(sender, e)
                    End Sub
 
         AddHandler Controlador_Produtos.Pesquisa_Concluida, Continua

@@ -154,7 +154,7 @@ Public Class UC_Movimento_Verificar_Impostos_XML_ICMS
 
 
     Private Async Sub Copiar_CST_Para_Todos_Click(sender As Object, e As RoutedEventArgs) Handles Copiar_CST_Para_Todos.Click
-
+        Copiar_CST_ICMS_Para_Todos(sender, Nothing)
     End Sub
 
 End Class

@@ -45,7 +45,7 @@ Public Class UC_Movimento_Verificar_Impostos_XML_IPI
 #Region "Botões"
 
     Private Async Sub Copiar_CST_Para_Todos_Click(sender As Object, e As RoutedEventArgs) Handles Copiar_CST_Para_Todos.Click
-
+        Copiar_CST_IPI_Para_Todos(sender, Nothing)
     End Sub
 
 #End Region
