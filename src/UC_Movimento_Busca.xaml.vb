@@ -182,7 +182,7 @@ Partial Class MovementSearchControl
                               ' follows a refused search, or a second completion, does nothing.
                               If _Espera_Busca Is Nothing Then Exit Sub
 
-                              Modulo_Animacoes.Ocultar_Tela(_Espera_Busca, 300, 0, True,,, Nothing)
+                              Modulo_Animacoes.Ocultar_Tela(_Espera_Busca, 300, 0, True, Sub() RaiseEvent Ocultar_Concluido_Busca(),, Nothing)
 
                               ' Cleared after hiding so a later completion cannot hide the same
                               ' animation twice.
