@@ -22,4 +22,17 @@ Public Class Financeiro_Contas_Consumo_Testes
         Assert.Equal("Nota Fiscal", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Controlador.Validar()).Nome_Campo)
     End Sub
 
+    <Fact>
+    Public Sub Conta_De_Consumo_Grava_Com_Tipo_Classe_E_Situacao_Das_Listas_Da_Tela()
+        Dim Tipo = S9_Ambiente.Ambiente.Grupo_Dados("Tipos_Consumo")(0)
+        Dim Classe = S9_Ambiente.Ambiente.Grupo_Dados("Classe_Documento_Contas_Consumo_Itens")(0)
+        Dim Situacao = S9_Ambiente.Ambiente.Grupo_Dados("Situacao_Documento")(0)
+        Dim Controlador As New Classe_Contas_Consumo
+        Controlador.Linha = New Contas_Consumo With {.Tipo_Consumo = Tipo.Codigo, .Ordem_Cli_For = 4, .NF_Numero = "1234", .Classe_Documento = Classe.Codigo,
+                                                    .Situacao_Documento = Situacao.Codigo, .Data_Emissao = New Date(2026, 3, 10), .Data_Entrada = New Date(2026, 3, 12),
+                                                    .Valor_Nota = 200D, .Valor_Consumido = 180D}
+        Controlador.Validar()
+        Assert.Equal({"06", "01", "00"}, {Tipo.Codigo, Classe.Codigo, Situacao.Codigo})
+    End Sub
+
 End Class

@@ -759,7 +759,9 @@ Public Class JaltaRioComboBox
         End Set
     End Property
 
-    Public Shared ReadOnly Grupo_DadosProperty As DependencyProperty = DependencyProperty.Register("Grupo_Dados", GetType(String), GetType(JaltaRioComboBox))
+    ''' <summary>The fixed list the box offers by itself, by its name (S9_Ambiente.Ambiente.Grupo_Dados: the kinds, classes and situations of the consumption bills).</summary>
+    Public Shared ReadOnly Grupo_DadosProperty As DependencyProperty = DependencyProperty.Register("Grupo_Dados", GetType(String), GetType(JaltaRioComboBox),
+        New PropertyMetadata(Nothing, Sub(d, e) If S9_Ambiente.Ambiente.Grupo_Dados(CStr(e.NewValue)) IsNot Nothing Then CType(d, JaltaRioComboBox).ItemsSource = S9_Ambiente.Ambiente.Grupo_Dados(CStr(e.NewValue))))
     Public Property Grupo_Dados As String
         Get
             Return CType(GetValue(Grupo_DadosProperty), String)
