@@ -52,12 +52,15 @@ Partial Public Class UC_Transferencia_Filiais_Dados
 
 #Region "  Registros  "
 
+    ''' <summary>The markup's fields bind through Tela_Pai, so it is a dependency property: they follow it once it is set.</summary>
+    Public Shared ReadOnly Tela_PaiProperty As DependencyProperty = DependencyProperty.Register("Tela_Pai", GetType(S9_Telas.Tela_Transferencia_Entre_Filiais), GetType(UC_Transferencia_Filiais_Dados))
     Public Property Tela_Pai() As S9_Telas.Tela_Transferencia_Entre_Filiais
         Get
             Return _Tela_Pai
         End Get
         Set(ByVal value As S9_Telas.Tela_Transferencia_Entre_Filiais)
             _Tela_Pai = value
+            SetValue(Tela_PaiProperty, value)
         End Set
     End Property
 

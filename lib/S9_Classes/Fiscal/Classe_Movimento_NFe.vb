@@ -283,9 +283,10 @@ Public Class Classe_Movimento_NFe
     ''' raised at the end.
     ''' </summary>
     Public Function Enviar_NFe_Selecionadas(Somente_Exportar As Boolean, Pasta_Exportacao As String) As Task
+        ' The exit date is asked before the sending starts: its handler opens a window, which only the screen's thread can.
+        If Not Dados_Hora_Saida_NFe.Preenchido AndAlso Not Somente_Exportar Then RaiseEvent Chama_Tela_Data_Saida()
         Return Task.Run(Sub()
                             Dim Notas = If(Lista_Selecionada.Count > 0, Lista_Selecionada.ToList(), If(Item_Selecionado Is Nothing, New List(Of View_Movimento_Resumo_NFe), New List(Of View_Movimento_Resumo_NFe) From {Item_Selecionado}))
-                            If Not Dados_Hora_Saida_NFe.Preenchido AndAlso Not Somente_Exportar Then RaiseEvent Chama_Tela_Data_Saida()
                             For Each Nota In Notas
                                 Mensagem = "Enviando NF-e de sequência " & Nota.Sequencia
                                 Try
