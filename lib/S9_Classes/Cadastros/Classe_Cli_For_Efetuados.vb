@@ -32,6 +32,18 @@ Public Class Classe_Cli_For_Efetuados
         End Get
     End Property
 
+    ''' <summary>The contact edited; its kind is read into Detalhe_Tipo_Contato, whose code box the editor shows.</summary>
+    Public Overrides Property Linha As View_Contatos_Efetuados_Tipo
+        Get
+            Return MyBase.Linha
+        End Get
+        Set(value As View_Contatos_Efetuados_Tipo)
+            MyBase.Linha = value
+            If value Is Nothing Then Exit Property
+            Detalhe_Tipo_Contato.Valor_Salvar = value.Ordem_Tipo_Contato
+        End Set
+    End Property
+
     ''' <summary>A new contact of the register, now, made by the user.</summary>
     Public Overloads Sub Nova_Linha(Ordem_Cli_For As Integer)
         MyBase.Nova_Linha()
