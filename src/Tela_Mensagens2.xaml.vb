@@ -57,6 +57,9 @@ Public Class MessagesPanel
 
         Carga = True
 
+        ' The folder tree and the limit list bind to Controlador_Mensagem, a property of this panel.
+        DataContext = Me
+
         ' Must exist before the vertical radio button is checked below, because its Checked
         ' handler places _Tela_Edicao into Grid_Host.
         _Tela_Edicao = New MessageEditorControl(Me)
