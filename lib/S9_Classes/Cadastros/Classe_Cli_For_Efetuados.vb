@@ -18,8 +18,8 @@ Public Class Classe_Cli_For_Efetuados
         MyBase.New(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
     End Sub
 
-    ''' <summary>The employee who made the contact.</summary>
-    Public ReadOnly Property Detalhe_Funcionario As New Detalhes_Sub_Tabela(Of Funcionarios)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+    ''' <summary>The employee who made the contact (by the Apelido the editor shows and compares).</summary>
+    Public ReadOnly Property Detalhe_Funcionario As New Detalhes_Sub_Tabela(Of Funcionarios)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Apelido", "Ordem")
 
     ''' <summary>The kind of the contact (Ordem_Tipo_Contato), with the register of the kinds.</summary>
     Public ReadOnly Property Detalhe_Tipo_Contato As New Detalhes_Sub_Tabela(Of Tipo_Contato_Efetuado)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
@@ -32,7 +32,7 @@ Public Class Classe_Cli_For_Efetuados
         End Get
     End Property
 
-    ''' <summary>The contact edited; its kind is read into Detalhe_Tipo_Contato, whose code box the editor shows.</summary>
+    ''' <summary>The contact edited; its kind and its employee are read into their lookups, which the save writes back.</summary>
     Public Overrides Property Linha As View_Contatos_Efetuados_Tipo
         Get
             Return MyBase.Linha
@@ -41,6 +41,7 @@ Public Class Classe_Cli_For_Efetuados
             MyBase.Linha = value
             If value Is Nothing Then Exit Property
             Detalhe_Tipo_Contato.Valor_Salvar = value.Ordem_Tipo_Contato
+            Detalhe_Funcionario.Valor_Salvar = value.Ordem_Funcionario
         End Set
     End Property
 
