@@ -22,7 +22,7 @@ Public Class Classe_Configuracoes_Tabelas_Divisao
     Public Property Ordem_Configuracao_Tabela As Integer
 
     ''' <summary>Whether the interval type of the installment may be chosen (the screen binds its field to it).</summary>
-    Public ReadOnly Property Permitir_Selecionar_Tipo_Intervalo As Boolean = True
+    Public Property Permitir_Selecionar_Tipo_Intervalo As Boolean = True
 
     ''' <summary>Lists the installments of the table, by number.</summary>
     Public Overloads Sub Pesquisar(Ordem_Tabela As Integer)
