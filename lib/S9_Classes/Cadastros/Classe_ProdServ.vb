@@ -589,10 +589,13 @@ Public Class Classe_ProdServ
             Controlador_Fotos.Pesquisar()
         ElseIf Nome.Contains("Promo") Then
             Controlador_Promocional.Pesquisar(True)
+            Envia_Propriedade_Alterada("Controlador_Promocional")
         ElseIf Nome.Contains("Fracion") Then
             Controlador_Fracionamento.Pesquisar()
+            Envia_Propriedade_Alterada("Controlador_Fracionamento")
         ElseIf Nome.Contains("Similar") Then
             Controlador_Similares.Pesquisar()
+            Envia_Propriedade_Alterada("Controlador_Similares")
         ElseIf Nome.Contains("Estoque_Min") Then
             Controlador_Estoque.Pesquisar()
         ElseIf Nome.Contains("Calculo_Preco") Then
