@@ -30,9 +30,9 @@ Public Class Lancamentos_Bancarios_Testes
         Dim Credito = Classe_Financeiro_Contas_Filtros_v2.Codigo(Credito_Debito.Credito)
         Dim Debito = Classe_Financeiro_Contas_Filtros_v2.Codigo(Credito_Debito.Debito)
         Dim Lancamentos = {
-            New Financeiro_Contas_Bancarias_Lancamentos With {.Ordem = 1, .Credito_Debito = Credito, .Valor = 100, .Descricao = "Depósito loja", .Data_Emissao = New Date(2026, 5, 2)},
-            New Financeiro_Contas_Bancarias_Lancamentos With {.Ordem = 2, .Credito_Debito = Credito, .Valor = 40, .Descricao = "TED cliente", .Data_Emissao = New Date(2026, 5, 3)},
-            New Financeiro_Contas_Bancarias_Lancamentos With {.Ordem = 3, .Credito_Debito = Debito, .Valor = 300, .Descricao = "Tarifa", .Data_Emissao = New Date(2026, 5, 4)}}.AsQueryable()
+            New View_Financeiro_Contas_Bancarias_Lancamentos With {.Ordem = 1, .Credito_Debito = Credito, .Valor = 100, .Descricao = "Depósito loja", .Data_Emissao = New Date(2026, 5, 2)},
+            New View_Financeiro_Contas_Bancarias_Lancamentos With {.Ordem = 2, .Credito_Debito = Credito, .Valor = 40, .Descricao = "TED cliente", .Data_Emissao = New Date(2026, 5, 3)},
+            New View_Financeiro_Contas_Bancarias_Lancamentos With {.Ordem = 3, .Credito_Debito = Debito, .Valor = 300, .Descricao = "Tarifa", .Data_Emissao = New Date(2026, 5, 4)}}.AsQueryable()
 
         Dim Adicoes = Filtro()
         Assert.Equal({2, 1}, Classe_Financeiro_Contas_Bancarias_Lancamentos_V2.Filtrar(Lancamentos, Adicoes).Select(Function(L) L.Ordem).ToArray())

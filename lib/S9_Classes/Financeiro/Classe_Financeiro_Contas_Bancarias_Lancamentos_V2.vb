@@ -5,7 +5,7 @@ Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' The search of bank entries (Financeiro_Contas_Bancarias_Lancamentos) by the filters of Filtro: bank account,
+''' The search of bank entries (View_Financeiro_Contas_Bancarias_Lancamentos, with their account's code and name) by the filters of Filtro: bank account,
 ''' value (equal to, at least or at most), issue and writing periods, document number and kind, description,
 ''' matched with the statement or not, and money coming in, going out or both (Tipo_Acao). Valida_Pesquisa
 ''' refuses a filter ticked without its value; the search lists the newest entries first.
@@ -91,11 +91,11 @@ Public Class Classe_Financeiro_Contas_Bancarias_Lancamentos_V2
     End Sub
 
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
-        Return Filtrar(Contexto_Pesquisa.Set(Of Financeiro_Contas_Bancarias_Lancamentos)(), Filtro)
+        Return Filtrar(Contexto_Pesquisa.Set(Of View_Financeiro_Contas_Bancarias_Lancamentos)(), Filtro)
     End Function
 
     ''' <summary>The entries of Lancamentos that pass the filters, newest first.</summary>
-    Public Shared Function Filtrar(Lancamentos As IQueryable(Of Financeiro_Contas_Bancarias_Lancamentos), Filtro As Filtros_Lancamentos) As IQueryable(Of Financeiro_Contas_Bancarias_Lancamentos)
+    Public Shared Function Filtrar(Lancamentos As IQueryable(Of View_Financeiro_Contas_Bancarias_Lancamentos), Filtro As Filtros_Lancamentos) As IQueryable(Of View_Financeiro_Contas_Bancarias_Lancamentos)
         Dim Consulta = Lancamentos
         With Filtro
             Dim Conta = If(.Detalhe_Conta_Bancaria.Valor_Salvar Is Nothing OrElse Not IsNumeric(.Detalhe_Conta_Bancaria.Valor_Salvar), 0, CInt(.Detalhe_Conta_Bancaria.Valor_Salvar))
