@@ -76,4 +76,13 @@ Public Class Mensagens_Testes
         Assert.Equal({3, 2, 1}, Controlador.Mensagens_A_Apagar(Mensagens, Hoje))
     End Sub
 
+    <Fact>
+    Public Sub A_Grade_Das_Mensagens_Recebe_Uma_Vista_Nova_A_Cada_Lista_Pesquisada()
+        Dim Controlador As New Classe_Mensagens
+        Dim Avisos As New List(Of String)
+        AddHandler Controlador.PropertyChanged, Sub(s, e) Avisos.Add(e.PropertyName)
+        Controlador.Inicia_Lista_Nao_Editavel({New View_Mensagens With {.Ordem = 1}, New View_Mensagens With {.Ordem = 2}})
+        Assert.Contains("Lista_Mensagens", Avisos)
+    End Sub
+
 End Class

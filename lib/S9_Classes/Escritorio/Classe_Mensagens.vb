@@ -41,6 +41,18 @@ Public Class Classe_Mensagens
     ''' <summary>The folder listed (a basic folder's name or one of the employee's folders).</summary>
     Public Property Pasta_Atual As String = Ex_Enumeradores.Ler_Nome(Pastas_Basicas_Mensagem.Meu_E_mail)
 
+    ''' <summary>The messages of Lista in the view the message grid shows (the screen moves its current row); made anew on each read, which the grid does when Lista changes.</summary>
+    Public ReadOnly Property Lista_Mensagens As JaltaRioControls.JaltaRioCollectionView
+        Get
+            Return If(Lista Is Nothing, Nothing, New JaltaRioControls.JaltaRioCollectionView(Lista))
+        End Get
+    End Property
+
+    Public Overrides Sub Envia_Propriedade_Alterada(<Runtime.CompilerServices.CallerMemberName> Optional Propriedade As String = Nothing)
+        MyBase.Envia_Propriedade_Alterada(Propriedade)
+        If Propriedade = "Lista" Then MyBase.Envia_Propriedade_Alterada("Lista_Mensagens")
+    End Sub
+
     Private _Controlador_Configuracoes As Classe_Mensagens_Configuracoes
     ''' <summary>The user's message settings.</summary>
     Public ReadOnly Property Controlador_Configuracoes As Classe_Mensagens_Configuracoes
