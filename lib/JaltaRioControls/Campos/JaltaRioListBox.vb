@@ -152,7 +152,7 @@ Public Class JaltaRioListBox
         End Set
     End Property
 
-    Public Shared ReadOnly ItensSourceProperty As DependencyProperty = DependencyProperty.Register("ItensSource", GetType(Object), GetType(JaltaRioListBox))
+    Public Shared ReadOnly ItensSourceProperty As DependencyProperty = DependencyProperty.Register("ItensSource", GetType(Object), GetType(JaltaRioListBox), New PropertyMetadata(Nothing, Sub(d, e) DirectCast(d, JaltaRioListBox).ItemsSource = TryCast(e.NewValue, System.Collections.IEnumerable)))
     Public Property ItensSource As Object
         Get
             Return CType(GetValue(ItensSourceProperty), Object)

@@ -195,6 +195,8 @@ Public MustInherit Class Classe_Movimento_Item
         Item.Editando = False
         _Lista.Add(Item)
         Envia_Propriedade_Alterada("Lista_Sem_Excluidos")
+        Envia_Propriedade_Alterada("Lista_Produtos_Sem_Excluidos")
+        Envia_Propriedade_Alterada("Lista_Servicos_Sem_Excluidos")
         Envia_Propriedade_Alterada("Lista_Tem_Registros")
     End Sub
 
@@ -220,6 +222,8 @@ Public MustInherit Class Classe_Movimento_Item
         End If
         If Item Is _Linha Then Linha = Nothing
         Envia_Propriedade_Alterada("Lista_Sem_Excluidos")
+        Envia_Propriedade_Alterada("Lista_Produtos_Sem_Excluidos")
+        Envia_Propriedade_Alterada("Lista_Servicos_Sem_Excluidos")
         Envia_Propriedade_Alterada("Lista_Tem_Registros")
     End Sub
 #End Region
