@@ -52,6 +52,13 @@ Public Class Classe_ProdServ_Filtros_Avancados
                    Not Desconsiderar_Filtros_Gravados)
     End Sub
 
+    ''' <summary>The kinds of item the search's type list offers: one entry per code of Tipo_Item (products, services).</summary>
+    Public ReadOnly Property Lista_Tipos_Item As Lista_Combo
+        Get
+            Return New Lista_Combo(Ex_Enumeradores.Listar(Of Tipo_Item)(Nothing).GroupBy(Function(E) E.Codigo).Select(Function(G) G.First()))
+        End Get
+    End Property
+
     ''' <summary>The code of the Tipo_Item listed (empty: products and services).</summary>
     Public Property Tipo_Prod_Serv As String
         Get
