@@ -78,6 +78,7 @@ Public Class UC_Movimento_Troca_Tabela
     Public Sub New(ByVal Tela_Pai As ITela_Movimento)
         InitializeComponent()
         _Tela_Pai = Tela_Pai
+        Me.DataContext = Me
     End Sub
 
 #End Region 'Construtor

@@ -22,6 +22,17 @@ Public Class SAT_Fiscal_Relatorios_Testes
     End Sub
 
     <Fact>
+    Public Sub Listas_Da_Rede_Do_SAT_Oferecem_Os_Codigos_Que_A_Config_Guarda()
+        ' The screen's boxes list the enums as Tipo_Enum does; the value chosen is the entry's code.
+        Dim Codigos = Function(Tipo As Type) JaltaRio_Funcoes.Ex_Enumeradores.Listar(Of Object)(Tipo).Select(Function(E) CStr(E.Codigo)).ToList()
+        Dim Rede As New Classe_Sat_Interface_Rede.Configuracao_Rede
+        Assert.Equal({"ETHE", "WIFI"}, Codigos(GetType(S9_Ambiente.Enumerador.SAT.Tipo_Rede_Sat)))
+        Assert.Equal({"DHCP", "IPFIX"}, Codigos(GetType(S9_Ambiente.Enumerador.SAT.Tipo_Lan_Sat)))
+        Assert.Contains(Rede.seg, Codigos(GetType(S9_Ambiente.Enumerador.SAT.Tipo_Seguranca_Rede_Sem_Fio_Sat)))
+        Assert.Equal({"0", "1", "2"}, Codigos(GetType(S9_Ambiente.Enumerador.SAT.Tipo_Proxy_Sat)))
+    End Sub
+
+    <Fact>
     Public Sub Log_Do_SAT_Vem_Em_Base64_Linha_A_Linha()
         Dim Log As New Classe_SAT_Extrair_Logs
         Dim Texto = Convert.ToBase64String(Text.Encoding.UTF8.GetBytes("20260101 ligado" & vbCrLf & "20260101 venda" & vbLf))
