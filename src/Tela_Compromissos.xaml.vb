@@ -286,6 +286,7 @@ Public Class Tela_Compromissos
                     End If
 
                     Dim Uc As New ChangeCommitmentEmployeeControl(Tela_Raiz)
+                    Uc.Combo_Funcionarios.ItemsSource = Controlador_Compromissos.Lista_Funcionarios_Alteracao
                     AddHandler Uc.Retorna_Novo_Funcionario, Sub(Ordem As Integer)
                                                                 Controlador_Compromissos.Alterar_Funcionario_Compromisso(Compromisso.Ordem, Ordem)
                                                                 Controlador_Compromissos.Consulta_Compromissos(Calendario.Data_Selecionada)
