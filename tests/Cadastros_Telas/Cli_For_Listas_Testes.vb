@@ -4,14 +4,11 @@ Imports Xunit
 
 Public Class Cli_For_Listas_Testes
 
-    ''' <summary>
-    ''' The register's Física/Jurídica box lists Fisica_Juridica_Cliente as its Tipo_Enum reads it: the codes its choice
-    ''' handler compares (F, J, and E for a foreigner, whose state becomes Exterior).
-    ''' </summary>
+    ''' <summary>The register's Tipo box offers every type its next-code menu gives a new register (C, F, R, S, O, U).</summary>
     <Fact>
-    Public Sub Fisica_Juridica_Oferece_Os_Codigos_Do_Cadastro()
-        Dim Codigos = Ex_Enumeradores.Listar(Of Object)(GetType(Fisica_Juridica_Cliente)).Select(Function(E) CStr(E.Codigo)).Distinct().ToList()
-        Assert.Equal({"F", "J", "E"}, Codigos)
+    Public Sub Tipo_Oferece_Os_Tipos_Do_Proximo_Codigo()
+        Dim Codigos = Ex_Enumeradores.Listar(Of Object)(GetType(Tipos_Cliente)).Select(Function(E) CStr(E.Codigo)).ToList()
+        Assert.Equal({"C", "F", "O", "R", "S", "U"}, Codigos.OrderBy(Function(C) C))
     End Sub
 
 End Class
