@@ -1831,9 +1831,9 @@ Public Class JaltaRioComboBox
         End Set
     End Property
 
-    ''' <summary>The kind of list the box offers by itself: "Estado" lists the states (their abbreviations, the value chosen).</summary>
+    ''' <summary>The kind of list the box offers by itself: "Estado" lists the states (their abbreviations, the value chosen) and Exterior ("EX"), which the registers set for a foreign party.</summary>
     Public Shared ReadOnly Tipo_ComboBoxProperty As DependencyProperty = DependencyProperty.Register("Tipo_ComboBox", GetType(String), GetType(JaltaRioComboBox),
-        New PropertyMetadata(Nothing, Sub(d, e) If String.Equals(CStr(e.NewValue), "Estado", StringComparison.OrdinalIgnoreCase) Then CType(d, JaltaRioComboBox).ItemsSource = S9_Ambiente.Ambiente.Estados_Brasil))
+        New PropertyMetadata(Nothing, Sub(d, e) If String.Equals(CStr(e.NewValue), "Estado", StringComparison.OrdinalIgnoreCase) Then CType(d, JaltaRioComboBox).ItemsSource = S9_Ambiente.Ambiente.Estados_Brasil.Concat({JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Estados.Exterior)}).ToArray()))
     Public Property Tipo_ComboBox As String
         Get
             Return CType(GetValue(Tipo_ComboBoxProperty), String)
