@@ -761,7 +761,10 @@ Public Class JaltaRioComboBox
 
     ''' <summary>The fixed list the box offers by itself, by its name (S9_Ambiente.Ambiente.Grupo_Dados: the kinds, classes and situations of the consumption bills).</summary>
     Public Shared ReadOnly Grupo_DadosProperty As DependencyProperty = DependencyProperty.Register("Grupo_Dados", GetType(String), GetType(JaltaRioComboBox),
-        New PropertyMetadata(Nothing, Sub(d, e) If S9_Ambiente.Ambiente.Grupo_Dados(CStr(e.NewValue)) IsNot Nothing Then CType(d, JaltaRioComboBox).ItemsSource = S9_Ambiente.Ambiente.Grupo_Dados(CStr(e.NewValue))))
+        New PropertyMetadata(Nothing, Sub(d, e)
+                                          Dim Lista = S9_Ambiente.Ambiente.Grupo_Dados(CStr(e.NewValue))
+                                          If Lista IsNot Nothing Then CType(d, JaltaRioComboBox).ItemsSource = Lista
+                                      End Sub))
     Public Property Grupo_Dados As String
         Get
             Return CType(GetValue(Grupo_DadosProperty), String)
@@ -1833,7 +1836,10 @@ Public Class JaltaRioComboBox
 
     ''' <summary>The kind of list the box offers by itself: "Estado" lists the states (their abbreviations, the value chosen) and Exterior ("EX"), which the registers set for a foreign party.</summary>
     Public Shared ReadOnly Tipo_ComboBoxProperty As DependencyProperty = DependencyProperty.Register("Tipo_ComboBox", GetType(String), GetType(JaltaRioComboBox),
-        New PropertyMetadata(Nothing, Sub(d, e) If String.Equals(CStr(e.NewValue), "Estado", StringComparison.OrdinalIgnoreCase) Then CType(d, JaltaRioComboBox).ItemsSource = S9_Ambiente.Ambiente.Estados_Brasil.Concat({JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Estados.Exterior)}).ToArray()))
+        New PropertyMetadata(Nothing, Sub(d, e) If String.Equals(CStr(e.NewValue), "Estado", StringComparison.OrdinalIgnoreCase) Then CType(d, JaltaRioComboBox).ItemsSource = Estados_E_Exterior))
+
+    ''' <summary>The list Tipo_ComboBox="Estado" offers: the 27 states and Exterior.</summary>
+    Private Shared ReadOnly Estados_E_Exterior As String() = S9_Ambiente.Ambiente.Estados_Brasil.Concat({JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Estados.Exterior)}).ToArray()
     Public Property Tipo_ComboBox As String
         Get
             Return CType(GetValue(Tipo_ComboBoxProperty), String)

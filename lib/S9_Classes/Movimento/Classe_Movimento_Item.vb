@@ -194,10 +194,7 @@ Public MustInherit Class Classe_Movimento_Item
         Item.Linha_Banco_Dados.Numero_Linha = If(_Lista.Count = 0, 0, _Lista.Max(Function(I) I.Linha_Banco_Dados.Numero_Linha)) + 1
         Item.Editando = False
         _Lista.Add(Item)
-        Envia_Propriedade_Alterada("Lista_Sem_Excluidos")
-        Envia_Propriedade_Alterada("Lista_Produtos_Sem_Excluidos")
-        Envia_Propriedade_Alterada("Lista_Servicos_Sem_Excluidos")
-        Envia_Propriedade_Alterada("Lista_Tem_Registros")
+        Avisar_Lista_Alterada()
     End Sub
 
     ''' <summary>
@@ -221,10 +218,7 @@ Public MustInherit Class Classe_Movimento_Item
             Item.Linha_Banco_Dados.Linha_Excluida = True
         End If
         If Item Is _Linha Then Linha = Nothing
-        Envia_Propriedade_Alterada("Lista_Sem_Excluidos")
-        Envia_Propriedade_Alterada("Lista_Produtos_Sem_Excluidos")
-        Envia_Propriedade_Alterada("Lista_Servicos_Sem_Excluidos")
-        Envia_Propriedade_Alterada("Lista_Tem_Registros")
+        Avisar_Lista_Alterada()
     End Sub
 #End Region
 
@@ -352,6 +346,14 @@ Public MustInherit Class Classe_Movimento_Item
         Pesquisar(_Controlador_Movimento.Linha.Ordem)
     End Sub
 
+    ''' <summary>Tells the screens that the list changed: the items left, products and services, and whether there are any.</summary>
+    Private Sub Avisar_Lista_Alterada()
+        Envia_Propriedade_Alterada("Lista_Sem_Excluidos")
+        Envia_Propriedade_Alterada("Lista_Produtos_Sem_Excluidos")
+        Envia_Propriedade_Alterada("Lista_Servicos_Sem_Excluidos")
+        Envia_Propriedade_Alterada("Lista_Tem_Registros")
+    End Sub
+
     ''' <summary>Reads the items of the movement of key Ordem_Movimento (a movement chosen in a search) in line order.</summary>
     Public Sub Pesquisar(Ordem_Movimento As Integer)
         Dim Linhas = _Controlador_Movimento.Contexto_Linha.Set(Of View_Movimento_Prod_Serv)().
@@ -366,10 +368,7 @@ Public MustInherit Class Classe_Movimento_Item
         Next
         _Qtde_Original_Itens = _Lista.Count
         Linha = Nothing
-        Envia_Propriedade_Alterada("Lista_Sem_Excluidos")
-        Envia_Propriedade_Alterada("Lista_Produtos_Sem_Excluidos")
-        Envia_Propriedade_Alterada("Lista_Servicos_Sem_Excluidos")
-        Envia_Propriedade_Alterada("Lista_Tem_Registros")
+        Avisar_Lista_Alterada()
     End Sub
 
     ''' <summary>Starts the empty list of a new movement.</summary>
@@ -377,10 +376,7 @@ Public MustInherit Class Classe_Movimento_Item
         _Lista.Clear()
         _Qtde_Original_Itens = 0
         Linha = Nothing
-        Envia_Propriedade_Alterada("Lista_Sem_Excluidos")
-        Envia_Propriedade_Alterada("Lista_Produtos_Sem_Excluidos")
-        Envia_Propriedade_Alterada("Lista_Servicos_Sem_Excluidos")
-        Envia_Propriedade_Alterada("Lista_Tem_Registros")
+        Avisar_Lista_Alterada()
     End Sub
 
     ''' <summary>
