@@ -104,7 +104,7 @@ Public Class Tela_Encomenda_Valida_Estoque
 
         ' Relies on Loaded having run: the field is only filled through Controlador_Encomenda
         ' there, and it is Nothing before that.
-        _Controlador_Encomendas.Detalhe_Filial.Selecionar(Tela_Raiz, Tela_em_Si, "Filiais - Busca", TextBox_Fornecedor_Codigo, , TextBox_Filial_Codigo.Text, Colunas:=Colunas, Margens_Topo_Base:=New Thickness(70, 10, 70, 10), Control_Foco_Cancelamento:=TextBox_Filial_Codigo)
+        _Controlador_Encomendas.Detalhe_Filial.Selecionar(Tela_Raiz, Tela_em_Si, "Filiais - Busca", TextBox_Fornecedor_Codigo, , TextBox_Filial_Codigo.Text, Colunas_Visiveis:=Colunas, Margens_Topo_Base:=New Thickness(70, 10, 70, 10), Control_Foco_Cancelamento:=TextBox_Filial_Codigo)
 
         ' Picks the search panel that Selecionar placed in Tela_Raiz; the type must match
         ' exactly, and if none is found the screen is not resized.
