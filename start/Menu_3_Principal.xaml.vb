@@ -201,6 +201,8 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Pedidos de Venda", "Relatorio_Pedidos_Venda", Function() New Tela_Rel_Pedido_de_Venda)
         Entrada(SubMenu_Relatorios, "Cobrança de Contas a Receber", "Relatorio_Cobranca", Function() New Tela_Rel_Contas_Receber_Cobranca)
         Entrada(SubMenu_Relatorios, "Lucratividade por Venda", "Relatorio_Lucratividade_Venda", Function() New Tela_Rel_Lucratividade_Venda)
+        Entrada(SubMenu_Relatorios, "Comissões", "Relatorio_Comissoes", Function() New CommissionReportScreen)
+        Entrada(SubMenu_Relatorios, "Comissões por Lucro", "Relatorio_Comissoes_Por_Lucro", Function() New Tela_Rel_Comissoes_Por_Lucro)
         Entrada(SubMenu_Relatorios, "Ordem de Coleta", "Relatorio_Ordem_Coleta", Function() New CollectionOrderReportScreen)
         Entrada(SubMenu_Relatorios, "Acompanhamento de Vendas", "Relatorio_Acompanhamento_Vendas", Function() New Tela_Rel_Acompanhamento_Venda)
         Entrada(SubMenu_Relatorios, "Contas a Pagar e Pagas", "Relatorio_Contas_Pagar_Pagas", Function() New Tela_Rel_Contas_A_Pagar_Pagas(S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorios_Contas.Analitico))
