@@ -95,7 +95,7 @@ Public Class Tela_Somente_Filtro_Caixa
     Private Sub B_Confirmar_Click(sender As Object, e As RoutedEventArgs) Handles B_Gravar.Click
 
         'Se nao informou a Caixa.
-        If Tela_Pai.Controlador.Detalhe_Caixa.Valor_Salvar = 0 Then
+        If Detalhe_Caixa.Valor_Salvar = 0 Then
 
             'Diz o erro
             Dim Erro As String = "O campo 'Caixa' deve ser preenchido."
@@ -127,7 +127,7 @@ Public Class Tela_Somente_Filtro_Caixa
         ' The choice is written to the parent's Controlador, and the result returns to Caixa
         ' through Controle_Retorno. The popup is inset 200 on the left and right and 70 on the top
         ' and bottom.
-        Tela_Pai.Controlador.Detalhe_Caixa.Selecionar(Tela_Pai.Tela_Raiz,
+        Detalhe_Caixa.Selecionar(Tela_Pai.Tela_Raiz,
                                  Tela_Pai.Tela_Em_Si,
                                  "Caixas - Busca",
                                  Caixa_Nome,
