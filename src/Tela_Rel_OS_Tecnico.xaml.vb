@@ -406,7 +406,7 @@ Public Class Tela_Rel_OS_Tecnico
 
     Espera_Circular = New Espera_Circular
 
-    Call Exibir_Tela(Espera_Circular, Tela_Raiz, Tela_Em_Si, False, 300, 0, True, AddressOf ShowSpinnerAsync, Margin_Tela, True, Nothing)
+    Call Exibir_Tela(Espera_Circular, Tela_Raiz, Tela_Em_Si, False, 300, 0, True, AddressOf OpenReportLater, Margin_Tela, True, Nothing)
 
   End Sub
 
