@@ -206,6 +206,8 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Comissões", "Relatorio_Comissoes", Function() New CommissionReportScreen)
         Entrada(SubMenu_Relatorios, "Comissões por Lucro", "Relatorio_Comissoes_Por_Lucro", Function() New Tela_Rel_Comissoes_Por_Lucro)
         Entrada(SubMenu_Relatorios, "Ordem de Coleta", "Relatorio_Ordem_Coleta", Function() New CollectionOrderReportScreen)
+        Entrada(SubMenu_Relatorios, "OS - Cliente", "Relatorio_OS_Cliente", Function() New Tela_Rel_OS_Cliente)
+        Entrada(SubMenu_Relatorios, "OS - Técnico", "Relatorio_OS_Tecnico", Function() New Tela_Rel_OS_Tecnico)
         Entrada(SubMenu_Relatorios, "Acompanhamento de Vendas", "Relatorio_Acompanhamento_Vendas", Function() New Tela_Rel_Acompanhamento_Venda)
         Entrada(SubMenu_Relatorios, "Contas a Pagar e Pagas", "Relatorio_Contas_Pagar_Pagas", Function() New Tela_Rel_Contas_A_Pagar_Pagas(S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorios_Contas.Analitico))
         Entrada(SubMenu_Relatorios, "Contas a Pagar e Pagas por Fornecedor", "Relatorio_Contas_Pagar_Pagas", Function() New Tela_Rel_Contas_A_Pagar_Pagas(S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorios_Contas.Sintetico))

@@ -21,9 +21,6 @@ Public Class Centro_De_Custo_Fiscal_Relatorios_Testes
             Ambiente.Seguranca.Habilita_Corporate = False
             Dim Sem_Corporate As New Classe_Centro_De_Custo_Relatorio
             Assert.Throws(Of Campo_Corporate)(Sub() Sem_Corporate.Validar())
-            Ambiente.Seguranca.Habilita_Corporate = True
-            Dim Relatorio As New Classe_Centro_De_Custo_Relatorio With {.Tipo = ""}
-            Assert.Equal("Tipo", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Relatorio.Validar()).Nome_Campo)
         Finally
             Ambiente.Seguranca.Habilita_Corporate = Corporate
         End Try

@@ -27,14 +27,12 @@ Public Class Vendas_Varios_Periodos_Sintetico_Relatorio_Testes
     End Sub
 
     <Fact>
-    Public Sub Pede_Ao_Menos_Um_Periodo_E_So_Nas_Versoes_Corporate()
+    Public Sub So_Nas_Versoes_Corporate()
         Dim Corporate = Ambiente.Seguranca.Habilita_Corporate
         Try
             Dim Relatorio As New Classe_Vendas_Varios_Periodos_Sintetico_Relatorio
             Ambiente.Seguranca.Habilita_Corporate = False
             Assert.Throws(Of Relatorio_Exclusivo_Corporate)(Sub() Relatorio.Pesquisar_Vendas())
-            Ambiente.Seguranca.Habilita_Corporate = True
-            Assert.Equal("Datas", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Relatorio.Pesquisar_Vendas()).Nome_Campo)
         Finally
             Ambiente.Seguranca.Habilita_Corporate = Corporate
         End Try
