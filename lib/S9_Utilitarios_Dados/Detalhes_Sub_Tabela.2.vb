@@ -57,6 +57,18 @@ Public Class Detalhes_Sub_Tabela(Of T As Class, TAlvo)
         End Set
     End Property
 
+    ''' <summary>The row chosen from a list of rows of T (a combo box): its key, code and text fill the values.</summary>
+    Public Property RegistroSelecionadoPesquisa As T
+        Get
+            Return _Linha_Detalhe
+        End Get
+        Set(value As T)
+            Preencher(value, True)
+            Preencher(value, False)
+            Avisar("RegistroSelecionadoPesquisa")
+        End Set
+    End Property
+
     Protected Overrides Sub Definir_Linha(Linha As Object)
         Linha_Detalhe = DirectCast(Linha, T)
     End Sub

@@ -12,13 +12,15 @@ Public Class Classe_Financeiro_Conta_Caderno_Filtro_v2
     Public ReadOnly Property Detalhe_Filial As New Detalhes_Sub_Tabela(Of Filiais)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
     Public ReadOnly Property Detalhe_Cli_For As New Detalhes_Sub_Tabela(Of Cli_For)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
     Public ReadOnly Property Detalhe_Vendedor As New Detalhes_Sub_Tabela(Of Funcionarios)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Apelido", "Ordem")
+    ''' <summary>The price table of the close of the accounts.</summary>
+    Public ReadOnly Property Detalhe_Tabela_Preco As New Detalhes_Sub_Tabela(Of Tabelas_Preco)(Ambiente.Banco_Dados.Conexao_Shop9, "Ordem", "Nome", "Ordem")
 
     ''' <summary>The latest entries first (otherwise the oldest first).</summary>
     Public Property Ordenar_Data_Decrescente As Boolean
 
     ''' <summary>Clears every filter.</summary>
     Public Sub Limpar_Propriedades()
-        For Each Detalhe As Detalhes_Sub_Tabela In {Detalhe_Filial, Detalhe_Cli_For, Detalhe_Vendedor}
+        For Each Detalhe As Detalhes_Sub_Tabela In {Detalhe_Filial, Detalhe_Cli_For, Detalhe_Vendedor, Detalhe_Tabela_Preco}
             Detalhe.Valor_Salvar = Nothing
             Detalhe.Valor_Chave = Nothing
             Detalhe.Valor_Detalhe = Nothing
