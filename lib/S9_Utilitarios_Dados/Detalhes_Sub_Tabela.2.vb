@@ -54,6 +54,7 @@ Public Class Detalhes_Sub_Tabela(Of T As Class, TAlvo)
         Set(value As T)
             _Linha_Detalhe = value
             Avisar("Linha_Detalhe")
+            Avisar("RegistroSelecionadoPesquisa")
         End Set
     End Property
 
@@ -65,7 +66,6 @@ Public Class Detalhes_Sub_Tabela(Of T As Class, TAlvo)
         Set(value As T)
             Preencher(value, True)
             Preencher(value, False)
-            Avisar("RegistroSelecionadoPesquisa")
         End Set
     End Property
 
