@@ -160,6 +160,8 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Movimento, "Entrega Futura: Cancelamento", "Saidas", Function() New Tela_Movimento_Prod_Serv_VEF(False))
         Entrada(Menu_Principal.Movimento, "Conta Caderno - Atualizar Valores", "Lancamento_Conta_Caderno", Function() New Tela_Conta_Caderno_Atualizar_Valores)
         Entrada(Menu_Principal.Movimento, "Conta Caderno - Lançamento", "Lancamento_Conta_Caderno", Function() New Tela_Conta_Caderno_Lancamento)
+        Entrada(Menu_Principal.Movimento, "Conta Caderno - Fechar Contas", "Lancamento_Conta_Caderno", Function() New Tela_Conta_Caderno_Fecha_Conta)
+        Entrada(Menu_Principal.Movimento, "Conta Caderno - Cartas", "Lancamento_Conta_Caderno", Function() New Tela_Carta_Cliente_Conta_Caderno)
         Entrada(Menu_Principal.Escritorio, "Documentos - Busca", "Documentos", Function() New Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.View_Documentos, S9_Classe_Dados.View_Documentos, S9_Classes.Classe_Documentos, DocumentRegistrationScreen)("Documentos - Busca", {"Busca_Simples"}, "", "Estilo_Borda_Externa_Escritorio", "Titulo", New Tela_Documento_Cadastro_Busca_Filtro, Nothing, Nothing, False, False, Nothing, "", "Últimos Acessados", Nothing, True, Nothing, False, Ambiente.Versao_Shop.Normal))
         Entrada(Menu_Principal.Escritorio, "Configuração de Impressoras", "Configuracao_Impressoras", Function() New Tela_Configuracao_Impressoras)
         Entrada(Menu_Principal.Escritorio, "Parâmetros Fiscais da Filial", "Parametros_Fiscais_Filial", Function() New UC_Fiscal_Gravar_Config_Filial)
