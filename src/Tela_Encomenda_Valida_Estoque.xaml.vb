@@ -89,10 +89,6 @@ Public Class Tela_Encomenda_Valida_Estoque
 
 #Region "Botões"
 
-    Private Sub Button_Valida_Estoque_Click(sender As Object, e As RoutedEventArgs) Handles Button_Valida_Estoque.Click
-        Valida_Estoque_Encomenda()
-    End Sub
-
 #End Region
 
 #Region "Eventos"

@@ -376,7 +376,7 @@ Public Class Classe_Movimento_Encomendas
         Reservar = False
         Quantidade_Disponivel = 0
         If Not Controlador_Configuracao.VERIFICAR_ESTOQUE Then Exit Sub
-        Dim Disponivel = Estoque_Disponivel()
+        Dim Disponivel = Estoque_Disponivel(Linha)
         If Disponivel <= 0 Then Exit Sub
         Quantidade_Disponivel = Math.Min(Disponivel, Linha.Quantidade)
         Mensagem = Texto_Estoque(Disponivel, Linha.Quantidade)
@@ -391,12 +391,12 @@ Public Class Classe_Movimento_Encomendas
         Return "Há " & Disponivel.ToString("0.###") & " em estoque de " & Quantidade.ToString("0.###") & " encomendados. Reservar o estoque e encomendar o restante, ou encomendar o total?"
     End Function
 
-    ''' <summary>The stock of the product (colour, size) in the branch less what pending orders reserved.</summary>
-    Private Function Estoque_Disponivel() As Decimal
-        Dim Ordem = Linha.Ordem, Filial = Linha.Ordem_Filial, Produto = Linha.Ordem_Prod_Serv, Cor = Linha.Ordem_Cor, Tamanho = Linha.Ordem_Tamanho
+    ''' <summary>The stock of the order's product (colour, size) in its branch less what other pending orders reserved.</summary>
+    Public Shared Function Estoque_Disponivel(Encomenda As Encomendas) As Decimal
+        Dim Ordem = Encomenda.Ordem, Filial = Encomenda.Ordem_Filial, Produto = Encomenda.Ordem_Prod_Serv, Cor = Encomenda.Ordem_Cor, Tamanho = Encomenda.Ordem_Tamanho
         Dim Pendente = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Situacao_Encomenda.Pendente))
         Dim Entrada = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada))
-        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+        Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Estoque = (From I In Contexto.Set(Of View_Movimento_Prod_Serv)()
                            Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
                            Where I.Ordem_Prod_Serv = Produto AndAlso I.Ordem_Cor = Cor AndAlso I.Ordem_Tamanho = Tamanho AndAlso Not I.Linha_Excluida AndAlso
@@ -408,6 +408,23 @@ Public Class Classe_Movimento_Encomendas
             Return Estoque - Reservado
         End Using
     End Function
+
+    ''' <summary>
+    ''' Shares the stock on hand among the pending orders given: the orders of a product (colour, size) of a branch,
+    ''' in date order, each take what is left of it up to their quantity (Quantidade_Disponivel). The stock is read
+    ''' (Estoque) for the first order of the product; what the others had reserved goes back to it, as they take
+    ''' their part here again.
+    ''' </summary>
+    Public Shared Sub Distribuir_Estoque(Encomendas As IEnumerable(Of Encomendas), Estoque As Func(Of Encomendas, Decimal))
+        For Each Produto In Encomendas.GroupBy(Function(E) New With {Key E.Ordem_Filial, Key E.Ordem_Prod_Serv, Key E.Ordem_Cor, Key E.Ordem_Tamanho})
+            Dim Ordenadas = Produto.OrderBy(Function(E) E.Data).ThenBy(Function(E) E.Sequencia).ToList()
+            Dim Disponivel = Estoque(Ordenadas(0)) + Ordenadas.Skip(1).Where(Function(E) E.Reservado).Sum(Function(E) E.Quantidade_Disponivel)
+            For Each Encomenda In Ordenadas
+                Encomenda.Quantidade_Disponivel = Math.Max(Math.Min(Disponivel, Encomenda.Quantidade), 0D)
+                Disponivel -= Encomenda.Quantidade_Disponivel
+            Next
+        Next
+    End Sub
 
     ''' <summary>Writes the order (with who wrote it and when) and the answer to the stock offered.</summary>
     Public Sub Gravar_Encomenda()
