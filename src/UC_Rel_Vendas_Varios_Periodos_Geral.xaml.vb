@@ -71,6 +71,9 @@ Public Class UC_Rel_Vendas_Varios_Periodos_Geral : Inherits UserControl
         Dim UC_Adicionar_Datas As New UC_Adicionar_Datas(Me)
         Modulo_Animacoes.Exibir_Tela(UC_Adicionar_Datas, Tela_Pai.Tela_Raiz, Tela_Em_Si)
 
+        AddHandler UC_Adicionar_Datas.Data_Adicionada, AddressOf Tela_Pai.Controlador.Adicionar_Datas
+        AddHandler UC_Adicionar_Datas.Data_Adicionada, Sub() Modulo_Animacoes.Ocultar_Tela(UC_Adicionar_Datas)
+        AddHandler UC_Adicionar_Datas.Fechou_Sem_Adicionar, Sub() Modulo_Animacoes.Ocultar_Tela(UC_Adicionar_Datas)
         ' Focus goes back to the add button whether a range was added or not. Queuing it at
         ' Background priority lets the dialog finish closing before focus moves.
         AddHandler UC_Adicionar_Datas.Data_Adicionada, Sub() Dispatcher.BeginInvoke(Sub() B_Adicionar_Data.Focus(), DispatcherPriority.Background)

@@ -77,15 +77,15 @@ Public Class UC_Vendas_Varios_Periodos_Selecoes
     Private Sub Text_Pesq1_Clicou_Lupa(sender As Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles Text_Pesq1.Clicou_Lupa
         ' The title comes from the configured name of the custom search field, not a fixed string.
         ' The same applies to Pesq2 and Pesq3.
-        CType(Tela_Pai.Controlador.Detalhe_Pesquisa1, Detalhes_Sub_Tabela(Of Pesquisa_1, Detalhe_Sub_Tabela_Padrao)).Selecionar(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Tela_Pai.Controlador.Pesquisa1 & " - Busca", Text_Pesq2, Nothing, Text_Pesq1.Text, Nothing, Nothing, Nothing, "", Nothing, Nothing, Nothing, Text_Pesq1, False, False, Ambiente.Estilo_Borda_Fundo_Modulos.Movimento, Nothing, 0, True, True, True, "")
+        CType(Tela_Pai.Controlador.Detalhe_Pesquisa1, Detalhes_Sub_Tabela(Of Pesquisa1, Detalhe_Sub_Tabela_Padrao)).Selecionar(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Tela_Pai.Controlador.Pesquisa1 & " - Busca", Text_Pesq2, Nothing, Text_Pesq1.Text, Nothing, Nothing, Nothing, "", Nothing, Nothing, Nothing, Text_Pesq1, False, False, Ambiente.Estilo_Borda_Fundo_Modulos.Movimento, Nothing, 0, True, True, True, "")
     End Sub
 
     Private Sub Text_Pesq2_Clicou_Lupa(sender As Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles Text_Pesq2.Clicou_Lupa
-        CType(Tela_Pai.Controlador.Detalhe_Pesquisa2, Detalhes_Sub_Tabela(Of Pesquisa_2, Detalhe_Sub_Tabela_Padrao)).Selecionar(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Tela_Pai.Controlador.Pesquisa2 & " - Busca", Text_Pesq3, Nothing, Text_Pesq2.Text, Nothing, Nothing, Nothing, "", Nothing, Nothing, Nothing, Text_Pesq2, False, False, Ambiente.Estilo_Borda_Fundo_Modulos.Movimento, Nothing, 0, True, True, True, "")
+        CType(Tela_Pai.Controlador.Detalhe_Pesquisa2, Detalhes_Sub_Tabela(Of Pesquisa2, Detalhe_Sub_Tabela_Padrao)).Selecionar(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Tela_Pai.Controlador.Pesquisa2 & " - Busca", Text_Pesq3, Nothing, Text_Pesq2.Text, Nothing, Nothing, Nothing, "", Nothing, Nothing, Nothing, Text_Pesq2, False, False, Ambiente.Estilo_Borda_Fundo_Modulos.Movimento, Nothing, 0, True, True, True, "")
     End Sub
 
     Private Sub Text_Pesq3_Clicou_Lupa(sender As Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles Text_Pesq3.Clicou_Lupa
-        CType(Tela_Pai.Controlador.Detalhe_Pesquisa3, Detalhes_Sub_Tabela(Of Pesquisa_3, Detalhe_Sub_Tabela_Padrao)).Selecionar(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Tela_Pai.Controlador.Pesquisa3 & " - Busca", Text_Cliente, Nothing, Text_Pesq3.Text, Nothing, Nothing, Nothing, "", Nothing, Nothing, Nothing, Text_Pesq3, False, False, Ambiente.Estilo_Borda_Fundo_Modulos.Movimento, Nothing, 0, True, True, True, "")
+        CType(Tela_Pai.Controlador.Detalhe_Pesquisa3, Detalhes_Sub_Tabela(Of Pesquisa3, Detalhe_Sub_Tabela_Padrao)).Selecionar(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Tela_Pai.Controlador.Pesquisa3 & " - Busca", Text_Cliente, Nothing, Text_Pesq3.Text, Nothing, Nothing, Nothing, "", Nothing, Nothing, Nothing, Text_Pesq3, False, False, Ambiente.Estilo_Borda_Fundo_Modulos.Movimento, Nothing, 0, True, True, True, "")
     End Sub
 
 #End Region 'Pesquisas
