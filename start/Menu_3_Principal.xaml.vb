@@ -300,6 +300,7 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Vendas por CFOP", "Relatorio_Vendas_CFOP", Function() New Tela_Rel_Vendas_Entradas_CFOP(S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorio_Movimento_Tipo_Movimento.Saida))
         Entrada(SubMenu_Relatorios, "Movimentação por Operação", "Relatorio_Movimentacao_Por_Operacao", Function() New Tela_Rel_Movimentacao_Por_Operacao)
         Entrada(SubMenu_Relatorios, "Vendas em Vários Períodos - Sintético", "Relatorio_Vendas_Varios_Periodos_Sintetico", Function() New Tela_Rel_Vendas_Varios_Periodos_Sintetico)
+        Entrada(SubMenu_Relatorios, "Vendas em Vários Períodos - Analítico", "Relatorio_Vendas_Varios_Periodos", Function() New Tela_Rel_Vendas_Varios_Periodos)
         Entrada(SubMenu_Relatorios, "Fluxo de Caixa Futuro", "Relatorio_Fluxo_Caixa_Futuro", Function() New FluxoCaixaFuturoScreen With {.Controlador = New S9_Classes.Classe_Fluxo_Caixa_Relatorio, .DataContext = .Controlador})
         Entrada(SubMenu_Relatorios, "Markup", "Relatorio_Markup", Function() New Tela_Rel_Markup)
         Entrada(SubMenu_Relatorios, "Inventário", "Relatorio_Inventario", Function() New Tela_Rel_Inventário)
