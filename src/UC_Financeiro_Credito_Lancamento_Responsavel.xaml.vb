@@ -61,7 +61,7 @@ Partial Public Class UC_Financeiro_Credito_Lancamento_Responsavel
         End If
         ' The row is saved before hiding, and Confirmou_Impressao is raised only from the hide
         ' callback, after the save.
-        Call Tela_Pai.Controlador.Gravar_Linha(False)
+        Call Tela_Pai.Controlador.Gravar_Linha()
         Call Modulo_Animacoes.Ocultar_Tela(Me, , , , Sub() RaiseEvent Confirmou_Impressao())
     End Sub
 

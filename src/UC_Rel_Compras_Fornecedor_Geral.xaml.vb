@@ -46,7 +46,7 @@ Public Class UC_Rel_Compras_Fornecedor_Geral
     Private Sub Text_Fornecedor_Clicou_Lupa(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles Text_Fornecedor.Clicou_Lupa
 
         'Chamando a tela
-        Dim Tela_Cliente_Nova As New Tela_Cli_For
+        Dim Tela_Cliente_Nova As New CustomerSupplierSearchFilterView
 
         'devido a ela ser muito grande, não mostrar os botões de gravar, pois no balconista sempre será disparada assim
         Tela_Cliente_Nova.B_Gravar.Visibility = System.Windows.Visibility.Hidden
