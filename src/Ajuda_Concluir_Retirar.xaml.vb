@@ -2,5 +2,6 @@
 ''' Has no members; this help screen has no code-behind logic.
 ''' </summary>
 Public Class Ajuda_Concluir_Retirar
+    Inherits JaltaRioControls.JaltaRioPopup
 
 End Class

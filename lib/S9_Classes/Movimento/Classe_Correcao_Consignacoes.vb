@@ -1,0 +1,191 @@
+Imports System.Collections.ObjectModel
+Imports JaltaRio_Classe_Dados
+Imports S9_Ambiente
+Imports S9_Classe_Dados
+Imports S9_Excecao.Excecoes.Validacao
+Imports S9_Utilitarios_Dados
+Imports Linha_Correcao = S9_Classes.Outros.Correcao_Erros.Correcao_Consignacoes.Detalhe.Correcao_ConsignacaoDetalhe
+Imports Tipo_Movimento = S9_Classes.Classe_Consignacoes_Relatorios.Tipos_Movimento_Consignacao
+
+Namespace Outros.Correcao_Erros.Correcao_Consignacoes
+
+    ''' <summary>
+    ''' The consignment correction, J043: the consignments of a customer (Entrada_Saida Entrada) or supplier (Saida), as
+    ''' the screen's searches choose, each with its balance; no data links a return or a sale to the consignment it
+    ''' settles, so the party's returns and sales of a product count against its oldest consignments, as the consignment
+    ''' report reads them. Localizar reads them (all, or only those with a balance) a page at a time; Marcar_Corrigir marks
+    ''' those of the page still open; Concluir checks the marks and the operations the option chosen needs. No data records
+    ''' a concluded consignment or a withdrawal, so nothing is written.
+    ''' </summary>
+    Public Class Classe_Correcao_Consignacoes
+        Inherits BindableBase
+
+        Private Const Qtde_Por_Pagina As Integer = 10
+
+        Private _Entrada_Saida As Enumerador.Tipos_Operacao = Enumerador.Tipos_Operacao.Saida
+        Private _Somente_Saldo_Aberto As Boolean
+        Private _Opcao_Retirar As Boolean
+        Private _Opcao_Retirar_Concluir As Boolean
+        Private _Opcao_Retirar_Mantendo_Todas_Operacoes As Boolean
+        Private _Detalhe As New ObservableCollection(Of Linha_Correcao)
+        Private _Consignacoes As New List(Of Linha_Correcao)
+        Private _Pagina_Atual As Integer
+        Private _Ultima_Pagina As Boolean = True
+
+        Public Property Entrada_Saida As Enumerador.Tipos_Operacao
+            Get
+                Return _Entrada_Saida
+            End Get
+            Set(value As Enumerador.Tipos_Operacao)
+                SetProperty(_Entrada_Saida, value)
+            End Set
+        End Property
+
+        Public ReadOnly Property Detalhe_Cli_For As New Detalhes_Sub_Tabela(Of Cli_For)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+        Public ReadOnly Property Opcoes As New Classe_Correcao_Consignacoes_Opcoes
+
+        Public Property Somente_Saldo_Aberto As Boolean
+            Get
+                Return _Somente_Saldo_Aberto
+            End Get
+            Set(value As Boolean)
+                SetProperty(_Somente_Saldo_Aberto, value)
+            End Set
+        End Property
+
+        ''' <summary>Excluir Retirada de Produtos.</summary>
+        Public Property Opcao_Retirar As Boolean
+            Get
+                Return _Opcao_Retirar
+            End Get
+            Set(value As Boolean)
+                SetProperty(_Opcao_Retirar, value)
+            End Set
+        End Property
+
+        ''' <summary>Concluir Marcados: what the marked consignments still hold leaves them through the effectivation and return operations.</summary>
+        Public Property Opcao_Retirar_Concluir As Boolean
+            Get
+                Return _Opcao_Retirar_Concluir
+            End Get
+            Set(value As Boolean)
+                SetProperty(_Opcao_Retirar_Concluir, value)
+            End Set
+        End Property
+
+        ''' <summary>Concluir Marcados Mantendo Operações.</summary>
+        Public Property Opcao_Retirar_Mantendo_Todas_Operacoes As Boolean
+            Get
+                Return _Opcao_Retirar_Mantendo_Todas_Operacoes
+            End Get
+            Set(value As Boolean)
+                SetProperty(_Opcao_Retirar_Mantendo_Todas_Operacoes, value)
+            End Set
+        End Property
+
+        ''' <summary>The consignments of the page shown.</summary>
+        Public Property Detalhe As ObservableCollection(Of Linha_Correcao)
+            Get
+                Return _Detalhe
+            End Get
+            Set(value As ObservableCollection(Of Linha_Correcao))
+                SetProperty(_Detalhe, value)
+            End Set
+        End Property
+
+        Public ReadOnly Property Pagina_Atual As Integer
+            Get
+                Return _Pagina_Atual
+            End Get
+        End Property
+
+        Public ReadOnly Property Ultima_Pagina As Boolean
+            Get
+                Return _Ultima_Pagina
+            End Get
+        End Property
+
+        ''' <summary>Reads the party's consignments anew (Recomecar) and shows the page asked.</summary>
+        Public Async Function Localizar(Pagina As Integer, Recomecar As Boolean) As Task
+            If Recomecar Then
+                Dim Cli_For = Classe_Consignacao_Configuracoes.Ordem(Detalhe_Cli_For)
+                If Cli_For = 0 Then Throw New Campo_Obrigatorio_Branco("Cliente", "O campo 'Cliente' deve ser preenchido.")
+                Dim Lado = Entrada_Saida, Somente_Aberto = Somente_Saldo_Aberto
+                _Consignacoes = Await Task.Run(Function() Ler_Consignacoes(Lado, Cli_For, Somente_Aberto))
+            End If
+            Dim Paginas = Math.Max(1, CInt(Math.Ceiling(_Consignacoes.Count / Qtde_Por_Pagina)))
+            Pagina = Math.Min(Math.Max(Pagina, 1), Paginas)
+            Detalhe = New ObservableCollection(Of Linha_Correcao)(_Consignacoes.Skip((Pagina - 1) * Qtde_Por_Pagina).Take(Qtde_Por_Pagina))
+            _Pagina_Atual = Pagina
+            _Ultima_Pagina = Pagina >= Paginas
+            Envia_Propriedade_Alterada("Pagina_Atual")
+            Envia_Propriedade_Alterada("Ultima_Pagina")
+        End Function
+
+        Private Shared Function Ler_Consignacoes(Lado As Enumerador.Tipos_Operacao, Cli_For As Integer, Somente_Aberto As Boolean) As List(Of Linha_Correcao)
+            Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+                Dim Lidos = (From I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking()
+                             Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
+                             Join V In Contexto.Set(Of View_Movimento_Pesquisa)() On V.Ordem_Movimento Equals M.Ordem
+                             Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
+                             Where Not I.Linha_Excluida AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso M.Ordem_Cli_For = Cli_For AndAlso I.Ordem_Prod_Serv IsNot Nothing
+                             Select M.Sequencia, M.Data, M.Entrada_Saida, Tipo_Da_Operacao = O.Tipo, I.Ordem_Prod_Serv, I.Ordem_Cor, I.Ordem_Tamanho, I.Ordem_Edicao,
+                                    I.Codigo, I.Nome, I.Quantidade, I.Preco_Unitario).ToList()
+                Dim Movimentos = Lidos.Select(Function(L) (L:=L, Tipo:=Classe_Consignacoes_Relatorios.Tipo_Movimento(Lado, L.Entrada_Saida, L.Tipo_Da_Operacao))).ToList()
+                Dim Consignados = Movimentos.Where(Function(X) X.Tipo = Tipo_Movimento.Consignacao).Select(
+                    Function(X) New Linha_Consignacao_Relatorio With {
+                        .Ordem_Cli_For = Cli_For, .Ordem_Prod_Serv = X.L.Ordem_Prod_Serv.Value, .Ordem_Cor = X.L.Ordem_Cor, .Ordem_Tamanho = X.L.Ordem_Tamanho,
+                        .Ordem_Edicao = X.L.Ordem_Edicao, .Sequencia = X.L.Sequencia, .Data = X.L.Data, .Codigo = X.L.Codigo, .Produto = X.L.Nome,
+                        .Preco_Unitario = X.L.Preco_Unitario, .Enviado = X.L.Quantidade})
+                Dim Acertos = Movimentos.Where(Function(X) X.Tipo = Tipo_Movimento.Devolucao OrElse X.Tipo = Tipo_Movimento.Venda).Select(
+                    Function(X) (Cli_For, X.L.Ordem_Prod_Serv.Value, X.L.Ordem_Cor, X.L.Ordem_Tamanho, X.L.Ordem_Edicao, If(X.L.Data, Date.MaxValue), X.Tipo, X.L.Quantidade))
+                Return Montar_Consignacoes(Consignados, Acertos, Somente_Aberto)
+            End Using
+        End Function
+
+        ''' <summary>
+        ''' The consigned products settled oldest first by the returns and sales given, gathered by consignment (oldest
+        ''' first); only those still holding a balance when Somente_Aberto.
+        ''' </summary>
+        Public Shared Function Montar_Consignacoes(Consignados As IEnumerable(Of Linha_Consignacao_Relatorio),
+                                                   Acertos As IEnumerable(Of (Ordem_Cli_For As Integer, Ordem_Prod_Serv As Integer, Ordem_Cor As Integer, Ordem_Tamanho As Integer, Ordem_Edicao As Integer,
+                                                                              Data As Date, Tipo As Tipo_Movimento, Quantidade As Decimal)),
+                                                   Somente_Aberto As Boolean) As List(Of Linha_Correcao)
+            Dim Linhas = Consignados.ToList()
+            Classe_Consignacoes_Relatorios.Consignacoes_Abertas(Linhas, Acertos)
+            Dim Lista = Linhas.GroupBy(Function(L) New With {Key L.Sequencia, Key L.Data}).OrderBy(Function(G) G.Key.Data).ThenBy(Function(G) G.Key.Sequencia).
+                Select(Function(G) New Linha_Correcao With {.Sequencia = G.Key.Sequencia, .Data = G.Key.Data, .Itens = G.ToList()}).ToList()
+            For Each Consignacao In Lista
+                Consignacao.Calcular_Saldo_Consignacoes_Abertas()
+            Next
+            Return Lista.Where(Function(C) Not Somente_Aberto OrElse C.Saldo > 0).ToList()
+        End Function
+
+        ''' <summary>Marks the consignments of the page that still hold a balance.</summary>
+        Public Sub Marcar_Corrigir()
+            For Each Consignacao In Detalhe.Where(Function(C) C.Saldo > 0)
+                Consignacao.Marcado = True
+            Next
+        End Sub
+
+        ''' <summary>Concluding the marked consignments that still hold a balance needs the effectivation and return operations.</summary>
+        Public Sub Verificar_Obrigatoriedade_Operacoes()
+            If Not Opcao_Retirar_Concluir OrElse Not _Consignacoes.Any(Function(C) C.Marcado AndAlso C.Saldo > 0) Then Exit Sub
+            If Classe_Consignacao_Configuracoes.Ordem(Opcoes.Detalhe_Operacao_Efetivacao) = 0 Then
+                Throw New Campo_Obrigatorio_Branco("Operação Efetivação", "O campo 'Operação Efetivação' deve ser preenchido.")
+            End If
+            If Classe_Consignacao_Configuracoes.Ordem(Opcoes.Detalhe_Operacao_Devolucao) = 0 Then
+                Throw New Campo_Obrigatorio_Branco("Operação Devolução", "O campo 'Operação Devolução' deve ser preenchido.")
+            End If
+        End Sub
+
+        ''' <summary>Checks that consignments are marked and that the option chosen has its operations.</summary>
+        Public Function Concluir() As Task
+            If Not _Consignacoes.Any(Function(C) C.Marcado) Then Throw New Campo_Incorreto("Marcar", "Nenhuma consignação foi marcada.")
+            Verificar_Obrigatoriedade_Operacoes()
+            Return Task.CompletedTask
+        End Function
+
+    End Class
+
+End Namespace

@@ -1,0 +1,29 @@
+Imports System.Collections.ObjectModel
+Imports S9_Classes
+Imports S9_Classes.Outros.Correcao_Erros.Correcao_Consignacoes
+Imports Xunit
+
+Public Class Correcao_Consignacao_Testes
+
+    <Fact>
+    Public Sub Acertos_Fecham_As_Consignacoes_Mais_Antigas_E_Marcar_Pega_So_As_Abertas()
+        Dim Linha = Function(Sequencia As Integer, Data As Date, Produto As Integer, Enviado As Decimal) _
+            New Linha_Consignacao_Relatorio With {.Sequencia = Sequencia, .Data = Data, .Ordem_Cli_For = 1, .Ordem_Prod_Serv = Produto, .Enviado = Enviado}
+        Dim Tipo = Classe_Consignacoes_Relatorios.Tipos_Movimento_Consignacao.Devolucao
+        Dim Consignados = {Linha(12, #5/10/2026#, 7, 4), Linha(10, #5/2/2026#, 7, 5), Linha(10, #5/2/2026#, 8, 1)}
+        Dim Acertos = {(1, 7, 0, 0, 0, #5/20/2026#, Tipo, 6D), (1, 8, 0, 0, 0, #5/20/2026#, Tipo, 1D)}
+
+        Assert.Equal({12}, Classe_Correcao_Consignacoes.Montar_Consignacoes(Consignados, Acertos, True).Select(Function(C) C.Sequencia))
+        Dim Todas = Classe_Correcao_Consignacoes.Montar_Consignacoes(Consignados, Acertos, False)
+        Assert.Equal({"10 0", "12 3"}, Todas.Select(Function(C) C.Sequencia & " " & C.Saldo))
+
+        Dim Correcao As New Classe_Correcao_Consignacoes With {.Detalhe = New ObservableCollection(Of Detalhe.Correcao_ConsignacaoDetalhe)(Todas)}
+        Correcao.Marcar_Corrigir()
+        Assert.Equal({False, True}, Todas.Select(Function(C) C.Marcado))
+
+        Todas(1).Itens(0).Devolvido += 2
+        Todas(1).Calcular_Saldo_Consignacoes_Abertas()
+        Assert.Equal(1D, Todas(1).Saldo)
+    End Sub
+
+End Class
