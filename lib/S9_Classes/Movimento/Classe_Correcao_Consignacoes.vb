@@ -10,12 +10,12 @@ Imports Tipo_Movimento = S9_Classes.Classe_Consignacoes_Relatorios.Tipos_Movimen
 Namespace Outros.Correcao_Erros.Correcao_Consignacoes
 
     ''' <summary>
-    ''' The consignment correction, J043: the consignments of a customer (Entrada_Saida Entrada) or supplier (Saida), as
-    ''' the screen's searches choose, each with its balance; no data links a return or a sale to the consignment it
-    ''' settles, so the party's returns and sales of a product count against its oldest consignments, as the consignment
-    ''' report reads them. Localizar reads them (all, or only those with a balance) a page at a time; Marcar_Corrigir marks
-    ''' those of the page still open; Concluir checks the marks and the operations the option chosen needs. No data records
-    ''' a concluded consignment or a withdrawal, so nothing is written.
+    ''' The consignment correction, J043: the consignments of the party chosen, of outputs (Entrada_Saida Saida) or of
+    ''' inputs (Entrada) as the consignment report reads them, each with its balance; no data links a return or a sale to
+    ''' the consignment it settles, so the party's returns and sales of a product count against its oldest consignments.
+    ''' Localizar reads them (all, or only those with a balance) a page at a time; Marcar_Corrigir marks those of the page
+    ''' still open; Concluir checks the marks and the operations the option chosen needs. No data records a concluded
+    ''' consignment or a withdrawal, so nothing is written.
     ''' </summary>
     Public Class Classe_Correcao_Consignacoes
         Inherits BindableBase
