@@ -55,6 +55,7 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Movimento, "Acerto de Consignação - Saídas", "Consignacao_Acerto_Saida", Function() New DockableScreen3(S9_Ambiente.Enumerador.Tipos_Operacao.Saida))
         Entrada(Menu_Principal.Movimento, "Acerto de Consignação - Entradas", "Consignacao_Acerto_Entrada", Function() New DockableScreen3(S9_Ambiente.Enumerador.Tipos_Operacao.Entrada))
         Entrada(Menu_Principal.Movimento, "Correção de Consignações", "Correcao_Consignacao", Function() New CorrecaoConsignacaoScreen)
+        Entrada(Menu_Principal.Movimento, "FCI: Gerar Arquivo e Retorno", "Arquivo_FCI", Function() New FciFileScreen)
         Entrada(SubMenu_Movimento_Entradas, "Entradas", "Entradas", Function() New Tela_Movimento_Entrada)
         Entrada(SubMenu_Movimento_Encomendas_Encomendas, "Encomendas", "Encomendas", Function() New Tela_Movimento_Encomendas)
         Entrada(SubMenu_Movimento_Encomendas_Encomendas, "Verificação de Estoque", "Encomendas_Valida_Estoque", Function() New Tela_Encomenda_Valida_Estoque)
