@@ -69,7 +69,7 @@ Partial Public Class NfeDestinadasScreen
         ' query, so the grid never reloads after a failed one.
         Dim Retorno = Await Controlador.Consultar_Sefaz()
         If Not String.IsNullOrEmpty(Retorno) Then
-            Await Dialogo.ShowAsync(Tela_Em_Si, Tela_Raiz, "Atenção", Retorno, estilo:=Botoes.Botao)
+            Await Dialogo.ShowAsync(Tela_Em_Si, Tela_Raiz, "Atenção", Retorno, estilo:=Dialogo.Botoes.Botao)
             B_Consultar.Focus()
             Return
         End If
@@ -84,7 +84,7 @@ Partial Public Class NfeDestinadasScreen
     Private Async Sub Buscar_Registros()
         Dim Retorno = Await Controlador.Buscar_Registros()
         If Not String.IsNullOrEmpty(Retorno) Then
-            Await Dialogo.ShowAsync(Tela_Em_Si, Tela_Raiz, "Atenção", Retorno, estilo:=Botoes.Botao, Item_Focar:=B_Buscar)
+            Await Dialogo.ShowAsync(Tela_Em_Si, Tela_Raiz, "Atenção", Retorno, estilo:=Dialogo.Botoes.Botao, Item_Focar:=B_Buscar)
             B_Buscar.Focus()
             Return
         End If
@@ -94,7 +94,7 @@ Partial Public Class NfeDestinadasScreen
     Private Async Sub Localizar_Registro(Ordem As Integer)
         Dim Mensagem_Busca = Await Controlador.Localizar_Registro(Ordem)
         If Not String.IsNullOrEmpty(Mensagem_Busca) Then
-            Await Dialogo.ShowAsync(Tela_Em_Si, Tela_Raiz, "Atenção", Mensagem_Busca, estilo:=Botoes.Botao, Item_Focar:=B_Buscar)
+            Await Dialogo.ShowAsync(Tela_Em_Si, Tela_Raiz, "Atenção", Mensagem_Busca, estilo:=Dialogo.Botoes.Botao, Item_Focar:=B_Buscar)
             Return
         End If
     End Sub
@@ -105,7 +105,7 @@ Partial Public Class NfeDestinadasScreen
         Dim Msg_Exp = Await Controlador.Exportar_XML_NFe(Item)
 
         If Not String.IsNullOrEmpty(Msg_Exp) Then
-            Await Dialogo.ShowAsync(Tela_Em_Si, Tela_Raiz, "Atenção", Msg_Exp, estilo:=Botoes.Botao, Item_Focar:=B_Buscar)
+            Await Dialogo.ShowAsync(Tela_Em_Si, Tela_Raiz, "Atenção", Msg_Exp, estilo:=Dialogo.Botoes.Botao, Item_Focar:=B_Buscar)
             Return
         End If
 

@@ -87,7 +87,7 @@ Public Class UC_NFe_Destinadas_Manifestacoes_Enviar_Manifestacao
 
         End If
 
-        Dim Exibir_XML As Tela_Ver_XML = New Tela_Ver_XML(XML:=XML, Elemento_Foco_Ao_Fechar:=B_Voltar)
+        Dim Exibir_XML As Tela_Ver_XML = New Tela_Ver_XML(XML:=XML, Retorno_Foco:=B_Voltar)
 
         'Exibe a tela
         Modulo_Animacoes.Exibir_Tela(Tela_Apresentar:=Exibir_XML,

@@ -16,6 +16,16 @@ Public Class NFe_Destinadas_Notas
         End Set
     End Property
 
+    Private _Chave_NFe As String
+    Public Property Chave_NFe As String
+        Get
+            Return _Chave_NFe
+        End Get
+        Set(value As String)
+            SetProperty(_Chave_NFe, value)
+        End Set
+    End Property
+
     Private _Codigo_Situacao_Manifestacao As String
     Public Property Codigo_Situacao_Manifestacao As String
         Get

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' STAND-IN for the SEFAZ web services of the NF-e and NFC-e (authorisation, status of the service, query of a note,
-''' events, number voiding), which are servers of the tax authority reached with the branch's digital certificate and
+''' events, number voiding, distribution of the documents addressed to the branch), which are servers of the tax authority reached with the branch's digital certificate and
 ''' are not part of this program. It stands for a computer that cannot reach them: every request fails with
 ''' Sem_Comunicacao, so no note is ever authorised, cancelled or voided by it; the notes stay as they were (not sent).
 ''' </summary>
@@ -33,6 +33,11 @@ Public Class Servico_NFe_SEFAZ
     ''' <summary>Sends an event (cancellation, correction letter, manifestation); returns retEnvEvento.</summary>
     Public Function Enviar_Evento(XML_Evento As String, UF As String, Ambiente_Producao As Boolean) As String
         Throw New Sem_Comunicacao("NFeRecepcaoEvento4", Classe_NFe_WebServices.Endereco("55", "Recepcao_Evento"))
+    End Function
+
+    ''' <summary>Asks the documents addressed to the branch, or one note by its key (NFeDistribuicaoDFe); returns retDistDFeInt.</summary>
+    Public Function Distribuicao_DFe(XML_Consulta As String, UF As String, Ambiente_Producao As Boolean) As String
+        Throw New Sem_Comunicacao("NFeDistribuicaoDFe", Classe_NFe_WebServices.Endereco("55", "Consulta_Destinados"))
     End Function
 
     ''' <summary>Asks the voiding of a range of numbers; returns retInutNFe.</summary>

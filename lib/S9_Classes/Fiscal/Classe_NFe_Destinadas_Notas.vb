@@ -1,0 +1,137 @@
+Imports System.IO
+Imports System.IO.Compression
+Imports System.Xml.Linq
+Imports S9_Ambiente
+Imports S9_Classe_Dados
+
+''' <summary>
+''' The NF-e addressed to the branch (table NFe_Destinadas_Notas). Consultar_Sefaz asks the SEFAZ distribution
+''' (Servico_NFe_SEFAZ.Distribuicao_DFe) for the documents of the branch's CNPJ and keeps each note received;
+''' Download_NFe asks the whole note of the current one by its key. A request the SEFAZ does not answer returns its
+''' message and changes nothing. Buscar_Registros lists the notes kept, Localizar_Registro reads one and
+''' Exportar_XML_NFe writes a downloaded note's XML to a file. Controlador_Eventos holds its manifestation.
+''' </summary>
+Public Class Classe_NFe_Destinadas_Notas
+    Inherits S9Classe_Dados(Of NFe_Destinadas_Notas)
+
+    Public Sub New()
+        MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+    End Sub
+
+    Public ReadOnly Property Controlador_Eventos As New Classe_NFe_Destinadas_Notas_Eventos
+
+    ''' <summary>The status of the last download (or why it failed).</summary>
+    Public Property Informacoes_Download As String
+    Public Property Download_XML_Envio As String
+    Public Property Download_XML_Retorno As String
+
+    ''' <summary>Asks the SEFAZ for the documents addressed to the branch and keeps the notes received.</summary>
+    Public Async Function Consultar_Sefaz() As Task(Of String)
+        Dim Resposta As XDocument
+        Try
+            Resposta = Await Task.Run(Function() Distribuicao(New XElement(XName.Get("distNSU", Classe_Movimento_NFe.Namespace_NFe),
+                                                                    New XElement(XName.Get("ultNSU", Classe_Movimento_NFe.Namespace_NFe), "000000000000000")), Nothing))
+        Catch ex As Servico_NFe_SEFAZ.Sem_Comunicacao
+            Return ex.Message
+        End Try
+        Return Gravar_Documentos(Resposta)
+    End Function
+
+    ''' <summary>Asks the SEFAZ for the whole XML of the current note by its key.</summary>
+    Public Async Function Download_NFe() As Task(Of String)
+        Dim Chave = If(Linha Is Nothing, "", Linha.Chave_NFe)
+        Dim Resposta As XDocument
+        Try
+            Resposta = Await Task.Run(Function() Distribuicao(New XElement(XName.Get("consChNFe", Classe_Movimento_NFe.Namespace_NFe),
+                                                                    New XElement(XName.Get("chNFe", Classe_Movimento_NFe.Namespace_NFe), Chave)), Me))
+        Catch ex As Servico_NFe_SEFAZ.Sem_Comunicacao
+            Informacoes_Download = ex.Message
+            Return ex.Message
+        End Try
+        Informacoes_Download = Gravar_Documentos(Resposta)
+        If Linha IsNot Nothing Then Acha1(Linha.Ordem, Nothing, True)
+        Return Informacoes_Download
+    End Function
+
+    Private Function Distribuicao(Pedido As XElement, Download As Classe_NFe_Destinadas_Notas) As XDocument
+        Dim Filial = Ambiente.Filial_Atual.Instancia
+        Dim UF As String = CStr(Filial.UF)
+        Dim Producao As Boolean = CBool(Filial.NFe_Producao)
+        Dim N As XNamespace = Classe_Movimento_NFe.Namespace_NFe
+        Dim Envio = New XElement(N + "distDFeInt", New XAttribute("versao", "1.01"),
+                        New XElement(N + "tpAmb", If(Producao, "1", "2")),
+                        New XElement(N + "cUFAutor", Classe_Movimento_NFe.Codigo_UF(UF)),
+                        New XElement(N + "CNPJ", New String(If(CStr(Filial.CNPJ), "").Where(AddressOf Char.IsDigit).ToArray())),
+                        Pedido).ToString()
+        If Download IsNot Nothing Then Download.Download_XML_Envio = Envio
+        Dim Retorno = New Servico_NFe_SEFAZ().Distribuicao_DFe(Envio, UF, Producao)
+        If Download IsNot Nothing Then Download.Download_XML_Retorno = Retorno
+        Return XDocument.Parse(Retorno)
+    End Function
+
+    ''' <summary>
+    ''' Keeps each note of the answer (retDistDFeInt, cStat 138) by its key: a summary (resNFe) with its situation, a
+    ''' whole note (procNFe) as its zipped XML. Returns the SEFAZ's reason when it sent no document.
+    ''' </summary>
+    Private Function Gravar_Documentos(Resposta As XDocument) As String
+        Dim N As XNamespace = Classe_Movimento_NFe.Namespace_NFe
+        Dim Valor = Function(Nome As String) Resposta.Root.Element(N + Nome)?.Value
+        If Valor("cStat") <> "138" Then Return "SEFAZ: " & Valor("cStat") & " - " & Valor("xMotivo")
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            For Each Documento In Resposta.Descendants(N + "docZip")
+                Dim XML = XDocument.Parse(Descompactar(Documento.Value))
+                Dim Chave = XML.Descendants(N + "chNFe").Select(Function(E) E.Value).FirstOrDefault()
+                If String.IsNullOrEmpty(Chave) Then Continue For
+                Dim Nota = Contexto.Set(Of NFe_Destinadas_Notas)().FirstOrDefault(Function(D) D.Chave_NFe = Chave)
+                If Nota Is Nothing Then
+                    Nota = New NFe_Destinadas_Notas With {.Chave_NFe = Chave, .Codigo_Situacao_Manifestacao = "0"}
+                    Contexto.Set(Of NFe_Destinadas_Notas)().Add(Nota)
+                End If
+                If CStr(Documento.Attribute("schema")).StartsWith("procNFe") Then
+                    Nota.NFe_Zip = Documento.Value
+                    Nota.Tem_NFe = True
+                Else
+                    Nota.Codigo_Situacao_NFe = XML.Descendants(N + "cSitNFe").Select(Function(E) E.Value).FirstOrDefault()
+                End If
+            Next
+            Contexto.SaveChanges()
+        End Using
+        Return ""
+    End Function
+
+    Private Shared Function Descompactar(Base64 As String) As String
+        Using Entrada As New GZipStream(New MemoryStream(Convert.FromBase64String(Base64)), CompressionMode.Decompress),
+              Leitor As New StreamReader(Entrada)
+            Return Leitor.ReadToEnd()
+        End Using
+    End Function
+
+    ''' <summary>Lists the notes kept.</summary>
+    Public Async Function Buscar_Registros() As Task(Of String)
+        Try
+            Dim Notas = Await Task.Run(Function()
+                                           Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+                                               Return Contexto.Set(Of NFe_Destinadas_Notas)().AsNoTracking().OrderByDescending(Function(D) D.Ordem).ToList()
+                                           End Using
+                                       End Function)
+            Inicia_Lista_Nao_Editavel(Notas)
+        Catch ex As Exception
+            Return ex.Message
+        End Try
+        Return ""
+    End Function
+
+    Public Async Function Localizar_Registro(Ordem As Integer) As Task(Of String)
+        Dim Achou = Await Task.Run(Function() Acha1(Ordem, Nothing, True))
+        Return If(Achou, "", "NF-e não encontrada.")
+    End Function
+
+    ''' <summary>Writes the XML of a downloaded note to the user's documents folder, named by its key.</summary>
+    Public Async Function Exportar_XML_NFe(Item As NFe_Destinadas_Notas) As Task(Of String)
+        If Item Is Nothing OrElse String.IsNullOrEmpty(Item.NFe_Zip) Then Return "A NF-e ainda não foi baixada."
+        Dim Arquivo = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), Item.Chave_NFe & "-nfe.xml")
+        Await Task.Run(Sub() File.WriteAllText(Arquivo, Descompactar(Item.NFe_Zip)))
+        Return "XML exportado em " & Arquivo & "."
+    End Function
+
+End Class
