@@ -25,7 +25,7 @@ Partial Public Class Tela_NFSe_Enviar_Varias
 
         Dim FilePath As String = Controlador.Arquivo_Serializacao
 
-        Extensoes.Desserealizar_Controlador(Me.Controlador, FilePath)
+        S9_Classes.Extensoes.Desserealizar_Controlador(Me.Controlador, FilePath)
 
         ' Set after restoring, so the value from the file does not override it.
         Me.Controlador.Serializa_Rapido = False
@@ -37,7 +37,7 @@ Partial Public Class Tela_NFSe_Enviar_Varias
         Dim FilePath As String = Controlador.Arquivo_Serializacao
         ' Saves the controller state to Arquivo_Serializacao so the next activation can restore
         ' it.
-        Extensoes.Serializar_Objeto(Me.Controlador, FilePath)
+        S9_Classes.Extensoes.Serializar_Objeto(Me.Controlador, FilePath)
     End Sub
 
     ''' <summary>
@@ -50,7 +50,7 @@ Partial Public Class Tela_NFSe_Enviar_Varias
         Catch ex As Exception
             _UC_Enviar_NFSe.Controlador.Mostrar_Espera_Cinza = False
             _UC_Enviar_NFSe.Controlador.Mensagem = ""
-            Dialogo.Exibir(Tela_Raiz, _UC_Enviar_NFSe.Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, _UC_Enviar_NFSe.B_Voltar, Nothing, "", TextAlignment.Center, False, True, False)
+            S9_Funcoes.Dialogo.Exibir(Tela_Raiz, _UC_Enviar_NFSe.Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", S9_Funcoes.Tamanhos_Dialogo_Modal.Medio, Nothing, _UC_Enviar_NFSe.B_Voltar, Nothing, "", TextAlignment.Center, False, True, False)
         End Try
     End Function
 

@@ -378,7 +378,7 @@ Public Class UC_Movimento_Enviar_Email_NFSe
 
         'Atualiza mensagem na tela
         Controlador.Controlador_NFSe.Mensagem = "Enviando e-mail..."
-        Exibir_Aguardar(_Container_Raiz, Me.Tela_Em_Si, Controlador.Controlador_NFSe.Mensagem)
+        S9_Funcoes.Exibir_Aguardar(_Container_Raiz, Me.Tela_Em_Si, Controlador.Controlador_NFSe.Mensagem)
 
         _Mensagem_Erro = ""
 
@@ -402,7 +402,7 @@ Public Class UC_Movimento_Enviar_Email_NFSe
 
         ' Envia mensagem na tela
         Controlador.Controlador_NFSe.Mensagem = "Enviando e-mail..."
-        Exibir_Aguardar(_Container_Raiz, Me.Tela_Em_Si, Controlador.Controlador_NFSe.Mensagem)
+        S9_Funcoes.Exibir_Aguardar(_Container_Raiz, Me.Tela_Em_Si, Controlador.Controlador_NFSe.Mensagem)
 
         ' With no sender configuration the method returns here, before the abort check and before
         ' the screen is hidden.
@@ -410,7 +410,7 @@ Public Class UC_Movimento_Enviar_Email_NFSe
 
             exibir_modulo_excecao("Configuração de e-mail não encontrado", "Modulo_Movimento_Email;Enviar_Varios_Emails;", 0)
 
-            Exibir_Dialogo(_Container_Raiz, Me.Tela_Em_Si, "Aviso", _Mensagem_Erro)
+            S9_Funcoes.Dialogo.Exibir(_Container_Raiz, Me.Tela_Em_Si, "Aviso", _Mensagem_Erro)
 
             Return
 
@@ -420,7 +420,7 @@ Public Class UC_Movimento_Enviar_Email_NFSe
 
             Controlador.Controlador_NFSe.Mensagem_Final = "Envio de e-mail cancelado"
 
-            Exibir_Dialogo(_Container_Raiz, Tela_Em_Si, "Atenção", Controlador.Controlador_NFSe.Mensagem_Final, , , , , "", Grande, , , B_Enviar)
+            S9_Funcoes.Dialogo.Exibir(_Container_Raiz, Tela_Em_Si, "Atenção", Controlador.Controlador_NFSe.Mensagem_Final, Tamanho:=Grande, Retorno_Foco:=B_Enviar)
 
             ' The cancel flag is reset, so the next attempt starts fresh.
             Cancelado = False
@@ -443,7 +443,7 @@ Public Class UC_Movimento_Enviar_Email_NFSe
             Else
                 Controlador.Controlador_NFSe.Mensagem_Final = "Enviando e-mail"
             End If
-            Exibir_Dialogo(_Container_Raiz, Tela_Em_Si, "Atenção", _Mensagem_Erro, , , , , Grande, , , B_Enviar)
+            S9_Funcoes.Dialogo.Exibir(_Container_Raiz, Tela_Em_Si, "Atenção", _Mensagem_Erro, Tamanho:=Grande, Retorno_Foco:=B_Enviar)
 
         End If
 

@@ -422,6 +422,14 @@ Public Class JaltaRioTela_Acoplavel
         If Elemento IsNot Nothing AndAlso IsAncestorOf(Elemento) Then _Ultimo_Foco = DirectCast(Elemento, IInputElement)
     End Sub
 
+    ''' <summary>Whether the screen's filters may be filled; a screen turns it off while it is shown.</summary>
+    Public Property Pode_Popular_Filtros As Boolean = True
+
+    ''' <summary>Keeps the state of the screen's controller; the screens that keep one override it.</summary>
+    Public Overridable Function Serializar() As Threading.Tasks.Task
+        Return Threading.Tasks.Task.CompletedTask
+    End Function
+
     ''' <summary>Minimises the window that shows the screen.</summary>
     Public Sub Minimizar()
         Dim Janela = Janela_Responsavel

@@ -56,13 +56,13 @@ Public Class View_Movimento_Resumo_NFSe
         End Set
     End Property
 
-    Private _Nome_Cli_For As String
-    Public Property Nome_Cli_For As String
+    Private _Cli_For_Nome As String
+    Public Property Cli_For_Nome As String
         Get
-            Return _Nome_Cli_For
+            Return _Cli_For_Nome
         End Get
         Set(value As String)
-            SetProperty(_Nome_Cli_For, value)
+            SetProperty(_Cli_For_Nome, value)
         End Set
     End Property
 

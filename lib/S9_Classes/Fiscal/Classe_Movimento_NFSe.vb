@@ -42,6 +42,22 @@ Public Class Classe_Movimento_NFSe
         End Set
     End Property
 
+    ''' <summary>How the last sending or e-mail ended, as the screens tell it.</summary>
+    Public Property Mensagem_Final As String = ""
+
+    Public Property Serializa_Rapido As Boolean
+
+    ''' <summary>The file that keeps the filters while the screen is left.</summary>
+    Public ReadOnly Property Arquivo_Serializacao As String
+        Get
+            Return System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "S9", "Classe_Movimento_NFSe_" & Ambiente.Usuario_Atual.Instancia.Ordem & ".xml")
+        End Get
+    End Property
+
+    Public Function Serializar() As Threading.Tasks.Task
+        Return Threading.Tasks.Task.Run(Sub() Extensoes.Serializar_Objeto(Me, Arquivo_Serializacao))
+    End Function
+
     ''' <summary>The errors of the last query, one line per note.</summary>
     Public ReadOnly Property Lista_Erros As New System.Collections.ObjectModel.ObservableCollection(Of String)
 
@@ -88,6 +104,22 @@ Public Class Classe_Movimento_NFSe
                 If InfNfse Is Nothing Then Throw New InvalidOperationException("A prefeitura ainda não autorizou o RPS.")
                 Dim Valor = Function(Nome As String) If(InfNfse.Elements().FirstOrDefault(Function(E) E.Name.LocalName = Nome)?.Value, "")
                 Gravar_Autorizacao(Nota, Valor("Numero"), Valor("CodigoVerificacao"))
+            Catch ex As Exception
+                Lista_Erros.Add("RPS " & Nota.Numero_RPS & ": " & ex.Message)
+            End Try
+        Next
+        Mensagem = ""
+    End Sub
+
+    ''' <summary>Sends to the city the RPS of the selected notes not yet authorised; the failures go to Lista_Erros.</summary>
+    Public Sub Enviar_NFSe_Selecionadas()
+        Lista_Erros.Clear()
+        Dim Filial = Ambiente.Filial_Atual.Instancia
+        For Each Nota In If(Lista_Selecionada.Count > 0, Lista_Selecionada.ToList(), If(Item_Selecionado Is Nothing, New List(Of View_Movimento_Resumo_NFSe), New List(Of View_Movimento_Resumo_NFSe) From {Item_Selecionado}))
+            Mensagem = "Enviando o RPS " & Nota.Numero_RPS
+            Try
+                If Nota.Situacao = "A" Then Throw New InvalidOperationException("A NFS-e já está autorizada.")
+                Call New Servico_NFSe_Prefeitura().Enviar_Lote_RPS(Nota.Numero_RPS, If(Filial Is Nothing, "", CStr(Filial.CNPJ)))
             Catch ex As Exception
                 Lista_Erros.Add("RPS " & Nota.Numero_RPS & ": " & ex.Message)
             End Try

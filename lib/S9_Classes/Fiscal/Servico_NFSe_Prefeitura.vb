@@ -5,6 +5,11 @@
 ''' </summary>
 Public Class Servico_NFSe_Prefeitura
 
+    ''' <summary>Sends a batch with the RPS to the city.</summary>
+    Public Sub Enviar_Lote_RPS(Numero_RPS As Integer, CNPJ_Prestador As String)
+        Throw New Servico_NFe_SEFAZ.Sem_Comunicacao("NFS-e da prefeitura")
+    End Sub
+
     ''' <summary>Asks the city the answer to the RPS sent (number of the NFS-e, verification code, link).</summary>
     Public Function Consultar_Lote_RPS(Numero_RPS As Integer, CNPJ_Prestador As String) As String
         Throw New Servico_NFe_SEFAZ.Sem_Comunicacao("NFS-e da prefeitura")
