@@ -96,6 +96,48 @@ Public Class Classe_Comissoes_Por_Venda_Relatorio
         Return CDate(Texto).Date
     End Function
 
+    ''' <summary>The period of the two dates (both required, the final not before the initial): Inicio, and Fim the day after the final.</summary>
+    Friend Shared Sub Ler_Periodo(Detalhe_Inicio As Detalhes_Sub_Tabela, Detalhe_Fim As Detalhes_Sub_Tabela, ByRef Inicio As Date, ByRef Fim As Date)
+        Inicio = Data(Detalhe_Inicio, "Data Inicial")
+        Fim = Data(Detalhe_Fim, "Data Final")
+        If Fim < Inicio Then Throw New Campo_Obrigatorio_Branco("Data Final", "A data final não pode ser anterior à data inicial.")
+        Fim = Fim.AddDays(1)
+    End Sub
+
+    ''' <summary>
+    ''' The lines (Calcular) of the sales read, each paid in instalments when an account its receipt made falls due after
+    ''' the sale's day, with their sellers and customers read from the database.
+    ''' </summary>
+    Friend Shared Function Calcular(Contexto As S9DbContext, Vendas As List(Of Movimento), Vendedor As Integer, Como As Integer) As List(Of Linha_Comissao_Venda)
+        Dim Ordens = Vendas.Select(Function(M) M.Ordem).ToList()
+        Dim Parceladas = (From R In Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)()
+                          Join C In Contexto.Set(Of Financeiro_Contas)() On C.Ordem_Formas_Recebimento_Pagamento Equals R.Ordem
+                          Join M In Contexto.Set(Of Movimento)() On R.Ordem_Movimento Equals M.Ordem
+                          Where Ordens.Contains(R.Ordem_Movimento) AndAlso C.Data_Vencimento > M.Data
+                          Select R.Ordem_Movimento).Distinct().ToList()
+        Dim Ordens_Vendedores = Vendas.SelectMany(Function(M) {M.Ordem_Vendedor1, M.Ordem_Vendedor2}).Distinct().ToList()
+        Dim Vendedores = Contexto.Set(Of Funcionarios)().AsNoTracking().Where(Function(F) Ordens_Vendedores.Contains(F.Ordem)).ToList().ToDictionary(Function(F) F.Ordem)
+        Dim Ordens_Clientes = Vendas.SelectMany(Function(M) {M.Ordem_Cli_For, M.Ordem_Comissionado}).Distinct().ToList()
+        Dim Clientes = Contexto.Set(Of Cli_For)().AsNoTracking().Where(Function(C) Ordens_Clientes.Contains(C.Ordem)).ToList().ToDictionary(Function(C) C.Ordem)
+        Return Calcular(Vendas.Select(Function(M) Tuple.Create(M, Parceladas.Contains(M.Ordem))), Vendedores, Clientes, Vendedor, Como)
+    End Function
+
+    ''' <summary>The layout of the lines (Linha_Comissao_Venda) under each seller, with the period, branch, seller and commissioned person chosen.</summary>
+    Friend Shared Function Novo_Layout(Titulo As String, Detalhe_Data_Inicio As Detalhes_Sub_Tabela, Detalhe_Data_Fim As Detalhes_Sub_Tabela,
+                                       Detalhe_Filial As Detalhes_Sub_Tabela, Detalhe_Vendedor As Detalhes_Sub_Tabela, Detalhe_Comissionado As Detalhes_Sub_Tabela) As Modelo_Relatorio
+        Dim Layout As New Modelo_Relatorio(Titulo)
+        Layout.Campo_Grupo = "Vendedor"
+        Layout.Titulo_Grupo = "Vendedor: "
+        Layout.Coluna("Sequencia", "Venda").Coluna("Data", "Data", "dd/MM/yyyy").Coluna("Cliente", "Cliente").Coluna("Comissionado", "Comissionado").
+            Coluna("Forma", "Vendas Como").Coluna("Produtos", "Produtos", "N2", True).Coluna("Servicos", "Serviços", "N2", True).Coluna("Comissao", "Comissão", "N2", True)
+        Layout.Cabecalho.Add(New Campo_Relatorio() With {.Text = Ambiente.Sistema.Nome_Empresa})
+        Layout.Filtro("Período", Convert.ToString(Detalhe_Data_Inicio.Valor_Salvar) & " a " & Convert.ToString(Detalhe_Data_Fim.Valor_Salvar))
+        Layout.Filtro("Filial", Detalhe_Filial.Valor_Detalhe)
+        Layout.Filtro("Vendedor", Detalhe_Vendedor.Valor_Detalhe)
+        Layout.Filtro("Comissionado", Detalhe_Comissionado.Valor_Detalhe)
+        Return Layout
+    End Function
+
     ''' <summary>Checks the fields and reads the sales with their sellers' commissions (Linhas); Pesquisa_Concluida follows (with the error, if any).</summary>
     Public Sub Pesquisar()
         Dim Filial = Chave_Filtro(Detalhe_Filial)
@@ -103,10 +145,8 @@ Public Class Classe_Comissoes_Por_Venda_Relatorio
             If Convert.ToString(Detalhe_Filial.Valor_Chave).Trim() <> "" Then Throw New Campo_Incorreto("Filial Acesso", "Filial não encontrada.")
             Throw New Campo_Obrigatorio_Branco("Filial", "O campo 'Filial' deve ser preenchido.")
         End If
-        Dim Inicio = Data(Detalhe_Data_Inicio, "Data Inicial")
-        Dim Fim = Data(Detalhe_Data_Fim, "Data Final")
-        If Fim < Inicio Then Throw New Campo_Obrigatorio_Branco("Data Final", "A data final não pode ser anterior à data inicial.")
-        Fim = Fim.AddDays(1)
+        Dim Inicio, Fim As Date
+        Ler_Periodo(Detalhe_Data_Inicio, Detalhe_Data_Fim, Inicio, Fim)
 
         Dim Erro As Exception = Nothing
         Try
@@ -121,17 +161,7 @@ Public Class Classe_Comissoes_Por_Venda_Relatorio
                                     (Vendedor = 0 OrElse M.Ordem_Vendedor1 = Vendedor OrElse M.Ordem_Vendedor2 = Vendedor) AndAlso
                                     (Comissionado = 0 OrElse M.Ordem_Comissionado = Comissionado)
                               Select M).ToList()
-                Dim Ordens = Vendas.Select(Function(M) M.Ordem).ToList()
-                Dim Parceladas = (From R In Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)()
-                                  Join C In Contexto.Set(Of Financeiro_Contas)() On C.Ordem_Formas_Recebimento_Pagamento Equals R.Ordem
-                                  Join M In Contexto.Set(Of Movimento)() On R.Ordem_Movimento Equals M.Ordem
-                                  Where Ordens.Contains(R.Ordem_Movimento) AndAlso C.Data_Vencimento > M.Data
-                                  Select R.Ordem_Movimento).Distinct().ToList()
-                Dim Ordens_Vendedores = Vendas.SelectMany(Function(M) {M.Ordem_Vendedor1, M.Ordem_Vendedor2}).Distinct().ToList()
-                Dim Vendedores = Contexto.Set(Of Funcionarios)().AsNoTracking().Where(Function(F) Ordens_Vendedores.Contains(F.Ordem)).ToList().ToDictionary(Function(F) F.Ordem)
-                Dim Ordens_Clientes = Vendas.SelectMany(Function(M) {M.Ordem_Cli_For, M.Ordem_Comissionado}).Distinct().ToList()
-                Dim Clientes = Contexto.Set(Of Cli_For)().AsNoTracking().Where(Function(C) Ordens_Clientes.Contains(C.Ordem)).ToList().ToDictionary(Function(C) C.Ordem)
-                Linhas = Calcular(Vendas.Select(Function(M) Tuple.Create(M, Parceladas.Contains(M.Ordem))), Vendedores, Clientes, Vendedor, Vendas_Como)
+                Linhas = Calcular(Contexto, Vendas, Vendedor, Vendas_Como)
             End Using
         Catch ex As Exception
             Erro = ex
@@ -143,16 +173,7 @@ Public Class Classe_Comissoes_Por_Venda_Relatorio
 
     ''' <summary>Prints the lines read, the sales under each seller with his commission and the totals.</summary>
     Public Sub Abrir_Relatorio()
-        Dim Layout As New Modelo_Relatorio("Comissões por Venda")
-        Layout.Campo_Grupo = "Vendedor"
-        Layout.Titulo_Grupo = "Vendedor: "
-        Layout.Coluna("Sequencia", "Venda").Coluna("Data", "Data", "dd/MM/yyyy").Coluna("Cliente", "Cliente").Coluna("Comissionado", "Comissionado").
-            Coluna("Forma", "Vendas Como").Coluna("Produtos", "Produtos", "N2", True).Coluna("Servicos", "Serviços", "N2", True).Coluna("Comissao", "Comissão", "N2", True)
-        Layout.Cabecalho.Add(New Campo_Relatorio() With {.Text = Ambiente.Sistema.Nome_Empresa})
-        Layout.Filtro("Período", Convert.ToString(Detalhe_Data_Inicio.Valor_Salvar) & " a " & Convert.ToString(Detalhe_Data_Fim.Valor_Salvar))
-        Layout.Filtro("Filial", Detalhe_Filial.Valor_Detalhe)
-        Layout.Filtro("Vendedor", Detalhe_Vendedor.Valor_Detalhe)
-        Layout.Filtro("Comissionado", Detalhe_Comissionado.Valor_Detalhe)
+        Dim Layout = Novo_Layout("Comissões por Venda", Detalhe_Data_Inicio, Detalhe_Data_Fim, Detalhe_Filial, Detalhe_Vendedor, Detalhe_Comissionado)
         Layout.Filtro("Vendas Como", {"À Vista", "A Prazo", "Ambas"}(Math.Max(0, Math.Min(2, Vendas_Como))))
         Relatorio.Aplica_Imagem(Layout.Imagem, Layout.Imagem.Location, Layout.Imagem.Size)
         Relatorio.Abrir(Linhas, Layout)

@@ -62,20 +62,12 @@ Public Class Classe_Comissoes_Simples_Movimento_Relatorio
                                    .Preco_Total_Serv = Itens.Where(Function(I) I.Tipo = Servico).Sum(Function(I) I.Preco_Total_Com_Desconto)}
     End Function
 
-    Private Shared Function Data(Detalhe As Detalhes_Lista_Estatica, Nome_Campo As String) As Date
-        Dim Texto = Convert.ToString(Detalhe.Valor_Salvar)
-        If Not IsDate(Texto) Then Throw New Campo_Obrigatorio_Branco(Nome_Campo, "O campo '" & Nome_Campo & "' deve ser preenchido.")
-        Return CDate(Texto).Date
-    End Function
-
     ''' <summary>Checks the fields and reads the commissions (Linhas); Pesquisa_Concluida follows (with the error, if any).</summary>
     Public Sub Pesquisar_Comissoes()
         Dim Filial = Chave_Filtro(Detalhe_Filial)
         If Filial = 0 AndAlso Convert.ToString(Detalhe_Filial.Valor_Chave).Trim() <> "" Then Throw New Campo_Incorreto("Filial Acesso", "Filial não encontrada.")
-        Dim Inicio = Data(Detalhe_Data_Inicio, "Data Inicial")
-        Dim Fim = Data(Detalhe_Data_Fim, "Data Final")
-        If Fim < Inicio Then Throw New Campo_Obrigatorio_Branco("Data Final", "A data final não pode ser anterior à data inicial.")
-        Fim = Fim.AddDays(1)
+        Dim Inicio, Fim As Date
+        Classe_Comissoes_Por_Venda_Relatorio.Ler_Periodo(Detalhe_Data_Inicio, Detalhe_Data_Fim, Inicio, Fim)
 
         Dim Erro As Exception = Nothing
         Try
@@ -99,18 +91,7 @@ Public Class Classe_Comissoes_Simples_Movimento_Relatorio
                              Select Item = I, Venda = M).ToList()
                 Dim Vendas = Itens.GroupBy(Function(X) X.Venda.Ordem).
                     Select(Function(G) Venda_Dos_Itens(G.First().Venda, G.Select(Function(X) X.Item))).ToList()
-                Dim Ordens = Vendas.Select(Function(M) M.Ordem).ToList()
-                Dim Parceladas = (From R In Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)()
-                                  Join C In Contexto.Set(Of Financeiro_Contas)() On C.Ordem_Formas_Recebimento_Pagamento Equals R.Ordem
-                                  Join M In Contexto.Set(Of Movimento)() On R.Ordem_Movimento Equals M.Ordem
-                                  Where Ordens.Contains(R.Ordem_Movimento) AndAlso C.Data_Vencimento > M.Data
-                                  Select R.Ordem_Movimento).Distinct().ToList()
-                Dim Ordens_Vendedores = Vendas.SelectMany(Function(M) {M.Ordem_Vendedor1, M.Ordem_Vendedor2}).Distinct().ToList()
-                Dim Vendedores = Contexto.Set(Of Funcionarios)().AsNoTracking().Where(Function(F) Ordens_Vendedores.Contains(F.Ordem)).ToList().ToDictionary(Function(F) F.Ordem)
-                Dim Ordens_Clientes = Vendas.SelectMany(Function(M) {M.Ordem_Cli_For, M.Ordem_Comissionado}).Distinct().ToList()
-                Dim Clientes = Contexto.Set(Of Cli_For)().AsNoTracking().Where(Function(C) Ordens_Clientes.Contains(C.Ordem)).ToList().ToDictionary(Function(C) C.Ordem)
-                Linhas = Classe_Comissoes_Por_Venda_Relatorio.Calcular(Vendas.Select(Function(M) Tuple.Create(M, Parceladas.Contains(M.Ordem))), Vendedores, Clientes,
-                                                                       Vendedor, Classe_Comissoes_Por_Venda_Relatorio.Ambas)
+                Linhas = Classe_Comissoes_Por_Venda_Relatorio.Calcular(Contexto, Vendas, Vendedor, Classe_Comissoes_Por_Venda_Relatorio.Ambas)
             End Using
         Catch ex As Exception
             Erro = ex
@@ -122,16 +103,7 @@ Public Class Classe_Comissoes_Simples_Movimento_Relatorio
 
     ''' <summary>Prints the lines read, the sales under each seller with his commission and the totals.</summary>
     Public Sub Abrir_Relatorios()
-        Dim Layout As New Modelo_Relatorio("Comissões")
-        Layout.Campo_Grupo = "Vendedor"
-        Layout.Titulo_Grupo = "Vendedor: "
-        Layout.Coluna("Sequencia", "Venda").Coluna("Data", "Data", "dd/MM/yyyy").Coluna("Cliente", "Cliente").Coluna("Comissionado", "Comissionado").
-            Coluna("Forma", "Vendas Como").Coluna("Produtos", "Produtos", "N2", True).Coluna("Servicos", "Serviços", "N2", True).Coluna("Comissao", "Comissão", "N2", True)
-        Layout.Cabecalho.Add(New Campo_Relatorio() With {.Text = Ambiente.Sistema.Nome_Empresa})
-        Layout.Filtro("Período", Convert.ToString(Detalhe_Data_Inicio.Valor_Salvar) & " a " & Convert.ToString(Detalhe_Data_Fim.Valor_Salvar))
-        Layout.Filtro("Filial", Detalhe_Filial.Valor_Detalhe)
-        Layout.Filtro("Vendedor", Detalhe_Vendedor.Valor_Detalhe)
-        Layout.Filtro("Comissionado", Detalhe_Comissionado.Valor_Detalhe)
+        Dim Layout = Classe_Comissoes_Por_Venda_Relatorio.Novo_Layout("Comissões", Detalhe_Data_Inicio, Detalhe_Data_Fim, Detalhe_Filial, Detalhe_Vendedor, Detalhe_Comissionado)
         Layout.Filtro("Classe", Detalhe_Classe.Valor_Detalhe)
         Layout.Filtro("Subclasse", Detalhe_SubClasse.Valor_Detalhe)
         Layout.Filtro("Família", Detalhe_Familia.Valor_Detalhe)

@@ -1,6 +1,3 @@
-Imports System.Collections.ObjectModel
-Imports JaltaRio_Classe_Dados
-Imports JaltaRio_Funcoes
 Imports S9_Ambiente
 Imports S9_Classe_Dados
 Imports S9_Excecao.Excecoes.Permissao
@@ -14,106 +11,45 @@ Imports S9_Utilitarios_Dados
 ''' them and raises Pesquisa_Concluida; Abrir_Relatorio prints them.
 ''' </summary>
 Public Class Classe_OS_Tecnico_Relatorio
-    Inherits Classe_Relatorio_Periodo
+    Inherits Classe_OS_Relatorio
 
-    Public Event Pesquisa_Concluida As Pesquisa_ConcluidaEventHandler
-
-    Private Shared ReadOnly Property Conexao As String
-        Get
-            Return Ambiente.Banco_Dados.Conexao_Shop9
-        End Get
-    End Property
-
-    Public ReadOnly Property Detalhe_Filial As New Detalhes_Sub_Tabela(Of Filiais)(Conexao, "Codigo", "Nome", "Ordem")
     Public ReadOnly Property Detalhe_Tecnico As New Detalhes_Sub_Tabela(Of Funcionarios)(Conexao, "Codigo", "Nome", "Ordem")
-    Public ReadOnly Property Detalhe_Cliente As New Detalhes_Sub_Tabela(Of Cli_For)(Conexao, "Codigo", "Nome", "Ordem")
 
-    Public Property Data_Inicial_Conclusao As Date?
-    Public Property Data_Final_Conclusao As Date?
-
-    Public ReadOnly Property Lista_Situacao As New ObservableCollection(Of Enum_Combo)
-
-    Private _Situacao_Selecionada As Enum_Combo
-    Public Property Situacao_Selecionada As Enum_Combo
+    Protected Overrides ReadOnly Property Filtro_Tecnico As Detalhes_Sub_Tabela
         Get
-            Return _Situacao_Selecionada
+            Return Detalhe_Tecnico
         End Get
-        Set(value As Enum_Combo)
-            SetProperty(_Situacao_Selecionada, value)
-        End Set
     End Property
-
-    Public ReadOnly Property Lista_Tipo_OS As New ObservableCollection(Of Enum_Combo)
-
-    Private _Tipo_OS_Selecionado As Enum_Combo
-    Public Property Tipo_OS_Selecionado As Enum_Combo
-        Get
-            Return _Tipo_OS_Selecionado
-        End Get
-        Set(value As Enum_Combo)
-            SetProperty(_Tipo_OS_Selecionado, value)
-        End Set
-    End Property
-
-    ''' <summary>The orders read by the last search.</summary>
-    Public Property Lista As New List(Of Linha_OS)
-
-    Public Sub Adiciona_Situacao()
-        Linha_OS.Adiciona_Situacao(Lista_Situacao)
-        Situacao_Selecionada = Lista_Situacao(0)
-    End Sub
-
-    Public Sub Adiciona_Tipo_OS()
-        Linha_OS.Adiciona_Tipo_OS(Lista_Tipo_OS)
-        Tipo_OS_Selecionado = Lista_Tipo_OS(0)
-    End Sub
 
     ''' <summary>
     ''' Refused (Relatorio_Exclusivo_Corporate) unless the licence grants the Corporate edition; opening dates required; a
     ''' finalization period needs both dates, the final not before the initial.
     ''' </summary>
-    Public Sub Validar()
+    Public Overrides Sub Validar()
         If Not Ambiente.Seguranca.Habilita_Corporate Then Throw New Relatorio_Exclusivo_Corporate()
-        Validar_Periodo()
-        If Data_Inicial_Conclusao.HasValue AndAlso Not Data_Final_Conclusao.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Final Conclusao", "Informe a data final de conclusão.")
-        If Data_Final_Conclusao.HasValue AndAlso Not Data_Inicial_Conclusao.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Inicial Conclusao", "Informe a data inicial de conclusão.")
-        If Data_Final_Conclusao < Data_Inicial_Conclusao Then Throw New Campo_Obrigatorio_Branco("Data Final Conclusao", "A data final de conclusão não pode ser anterior à data inicial.")
+        MyBase.Validar()
     End Sub
 
     ''' <summary>The orders of the filters (Lista); Pesquisa_Concluida follows (with the error, if any).</summary>
     Public Sub Pesquisar_OS_Tecnico()
-        Validar()
-        Dim Erro As Exception = Nothing
-        Try
-            Lista = Linha_OS.Filtrar(Linha_OS.Ler(Chave_Filtro(Detalhe_Filial), Data_Inicial.Value, Data_Final.Value, Chave_Filtro(Detalhe_Cliente), Chave_Filtro(Detalhe_Tecnico)),
-                                     If(Situacao_Selecionada Is Nothing, Nothing, CStr(Situacao_Selecionada.Valor)),
-                                     If(Tipo_OS_Selecionado Is Nothing, Nothing, CStr(Tipo_OS_Selecionado.Valor)), Data_Inicial_Conclusao, Data_Final_Conclusao).
-                    OrderBy(Function(L) L.Tecnico).ToList()
-        Catch ex As Exception
-            Erro = ex
-        End Try
-        Dim Args As New Pesquisa_ConcluidaEventArgs(Lista.Count, Lista, Erro)
-        RaiseEvent Pesquisa_Concluida(Me, Args)
-        If Erro IsNot Nothing AndAlso Not Args.Handled Then Throw Erro
+        Pesquisar()
     End Sub
 
-    ''' <summary>Prints the orders read under their technician.</summary>
-    Public Sub Abrir_Relatorio()
+    Protected Overrides Function Grupo(Linha As Linha_OS) As String
+        Return Linha.Tecnico
+    End Function
+
+    ''' <summary>The screen marks the finalization dates of a Campo_Obrigatorio_Branco named "Data Inicial Conclusao" or "Data Final Conclusao".</summary>
+    Protected Overrides Function Erro_Conclusao(Final As Boolean, Mensagem As String) As Exception
+        Return New Campo_Obrigatorio_Branco(If(Final, "Data Final Conclusao", "Data Inicial Conclusao"), Mensagem)
+    End Function
+
+    ''' <summary>The orders under their technician.</summary>
+    Protected Overrides Function Novo_Layout() As Modelo_Relatorio
         Dim Layout As New Modelo_Relatorio("OS - Técnico")
         Layout.Campo_Grupo = "Tecnico"
         Layout.Titulo_Grupo = "Técnico: "
-        Layout.Coluna("Numero", "OS").Coluna("Data", "Abertura", "dd/MM/yyyy").Coluna("Cliente", "Cliente").Coluna("Item", "Item").
-            Coluna("Situacao", "Situação").Coluna("Entregue_Data", "Finalização", "dd/MM/yyyy").Coluna("Total", "Total", "N2", True)
-        Layout.Cabecalho.Add(New Campo_Relatorio() With {.Text = Ambiente.Sistema.Nome_Empresa})
-        Layout.Cabecalho.Add(New Campo_Relatorio("Período") With {.Text = Data_Inicial.Value.ToString("dd/MM/yyyy") & " a " & Data_Final.Value.ToString("dd/MM/yyyy")})
-        If Data_Inicial_Conclusao.HasValue Then Layout.Filtro("Finalização", Data_Inicial_Conclusao.Value.ToString("dd/MM/yyyy") & " a " & Data_Final_Conclusao.Value.ToString("dd/MM/yyyy"))
-        Layout.Filtro("Filial", Detalhe_Filial.Valor_Detalhe)
-        Layout.Filtro("Técnico", Detalhe_Tecnico.Valor_Detalhe)
-        Layout.Filtro("Cliente", Detalhe_Cliente.Valor_Detalhe)
-        If Situacao_Selecionada IsNot Nothing Then Layout.Filtro("Situação", Situacao_Selecionada.Nome)
-        If Tipo_OS_Selecionado IsNot Nothing Then Layout.Filtro("Tipo", Tipo_OS_Selecionado.Nome)
-        Relatorio.Aplica_Imagem(Layout.Imagem, Layout.Imagem.Location, Layout.Imagem.Size)
-        Relatorio.Abrir(Lista, Layout)
-    End Sub
+        Return Layout.Coluna("Numero", "OS").Coluna("Data", "Abertura", "dd/MM/yyyy").Coluna("Cliente", "Cliente").Coluna("Item", "Item")
+    End Function
 
 End Class
