@@ -428,34 +428,6 @@ Public Class Tela_Encomenda_Pedido_Compra
 
 #Region "Métodos"
 
-    ''' <summary>
-    ''' Async Sub: exceptions cannot reach the caller, so they are handled here. Only a blank
-    ''' Operacao field is reported: the dialog is shown, then the settings screen opens with that
-    ''' message.
-    ''' </summary>
-    Private Async Sub Gerar_Pedidos()
-        Dim Erro_Gravacao As Exception = Nothing
-        Dim Fornecedor_Pedido As Integer = -1
-
-        Try
-            Await Controlador_Encomendas_Entrada.Gerar_Pedidos()
-        Catch ex As Campo_Obrigatorio_Branco
-            If ex.Nome_Campo = "Operacao" Then
-                Dialogo.Exibir(Tela_Raiz,
-                               Tela_em_Si,
-                               "Pedido(s) não gerado(s)",
-                               ex.Message,
-                               Tamanho:=Tamanhos_Dialogo_Modal.Pequeno,
-                               CallBack_Depois:=
-                Sub()
-                    Abrir_Tela_Configuracao(ex.Message)
-                End Sub)
-            End If
-        Catch ex2 As Exception
-            Dim Mensagem_Erro As Exception = ex2
-        End Try
-    End Sub
-
     Private Sub Pesquisa_Concluida() Handles _Controlador_Encomendas_Entrada.Pesquisa_Concluida
         ' BeginInvoke queues this work on the UI thread, whatever thread raised the event.
         Dispatcher.BeginInvoke(Sub()
