@@ -8,11 +8,25 @@ Partial Public Class Tela_Encomenda_Pedido_Compra
     Partial Private Class PurchaseOrderErrorClosure
         Public Validacao As Campo_Obrigatorio_Branco
         Public Tela As Tela_Encomenda_Pedido_Compra
+
+        ''' <summary>A blank operation is shown, then the settings screen opens with its message.</summary>
+        Public Sub MostrarValidacao()
+            Tela._Espera = Nothing
+            Dialogo.Exibir(Tela.Tela_Raiz, Tela.Tela_em_Si, "Pedido(s) não gerado(s)", Validacao.Message, Tamanho:=Tamanhos_Dialogo_Modal.Pequeno, CallBack_Depois:=
+                Sub()
+                    If Validacao.Nome_Campo = "Operacao" Then Tela.Abrir_Tela_Configuracao(Validacao.Message)
+                End Sub)
+        End Sub
     End Class
 
     Partial Private Class ErrorContext
         Public Erro As Exception
         Public Tela As Tela_Encomenda_Pedido_Compra
+
+        Public Sub MostrarErro()
+            Tela._Espera = Nothing
+            Dialogo.Exibir(Tela.Tela_Raiz, Tela.Tela_em_Si, "Pedido(s) não gerado(s)", Erro.Message, Tamanho:=Tamanhos_Dialogo_Modal.Pequeno)
+        End Sub
     End Class
 
     ''' <summary>

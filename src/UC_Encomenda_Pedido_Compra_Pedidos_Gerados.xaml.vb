@@ -210,7 +210,7 @@ Public Class UC_Encomenda_Pedido_Compra_Pedidos_Gerados
             End If
 
             ' The stack is shared by every recursive call and is drained as orders are sent.
-            Dim PilhaItem As New Stack(Of Classe_Movimento_Encomenda_Gerado)(Controlador_Encomendas_Entrada.Lista_Movimento_Encomenda)
+            Dim PilhaItem As New Stack(Of Classe_Movimento_Entrada_Tela_Entrada)(Controlador_Encomendas_Entrada.Lista_Movimento_Encomenda)
 
             Enviar_Email(PilhaItem)
 
@@ -235,8 +235,8 @@ Public Class UC_Encomenda_Pedido_Compra_Pedidos_Gerados
     ''' so orders go out one after another, each with its own layout screen. Because the stack is
     ''' built from the list, the last order in the list is sent first.
     ''' </summary>
-    Private Sub Enviar_Email(ItensPendentes As Stack(Of Classe_Movimento_Encomenda_Gerado))
-        Dim ItemAtual As Classe_Movimento_Encomenda_Gerado = ItensPendentes.Pop
+    Private Sub Enviar_Email(ItensPendentes As Stack(Of Classe_Movimento_Entrada_Tela_Entrada))
+        Dim ItemAtual As Classe_Movimento_Entrada_Tela_Entrada = ItensPendentes.Pop
 
         Dim tela_Config_email = New Tela_Configuracao_Layout_Email
 

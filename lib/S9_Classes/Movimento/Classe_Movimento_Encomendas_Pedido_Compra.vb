@@ -64,7 +64,7 @@ Public Class Classe_Movimento_Encomendas_Pedido_Compra
 
     ''' <summary>The purchase orders' operation must be set, and each order selected must name its supplier.</summary>
     Public Sub Valida_Pedidos_Compra()
-        If Controlador_Configuracoes.ORDEM_MOVIMENTO_PEDIDO_COMPRA = 0 Then Throw New Campo_Obrigatorio_Branco("Operação", "Informe a operação de entrada dos pedidos de compra nas configurações.")
+        If Controlador_Configuracoes.ORDEM_MOVIMENTO_PEDIDO_COMPRA = 0 Then Throw New Campo_Obrigatorio_Branco("Operacao", "Informe a operação de entrada dos pedidos de compra nas configurações.")
         Dim Sem_Fornecedor = Procura_Encomendas_Selecionadas().FirstOrDefault(Function(E) String.IsNullOrEmpty(E.Codigo_Fornecedor))
         If Sem_Fornecedor IsNot Nothing Then Throw New Campo_Obrigatorio_Branco("Fornecedor", "A encomenda " & Sem_Fornecedor.Sequencia & " não tem fornecedor.")
     End Sub
