@@ -428,12 +428,6 @@ Public Class Tela_Encomenda_Pedido_Compra
 
 #Region "Métodos"
 
-            End If
-        Catch ex2 As Exception
-            Dim Mensagem_Erro As Exception = ex2
-        End Try
-    End Sub
-
     Private Sub Pesquisa_Concluida() Handles _Controlador_Encomendas_Entrada.Pesquisa_Concluida
         ' BeginInvoke queues this work on the UI thread, whatever thread raised the event.
         Dispatcher.BeginInvoke(Sub()
