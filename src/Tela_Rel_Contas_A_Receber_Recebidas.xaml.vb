@@ -443,26 +443,6 @@ Public Class Tela_Rel_Contas_A_Receber_Recebidas : Inherits JaltaRioTela_Acoplav
         Imprimir()
     End Sub
 
-        Catch ex As Excecoes.Validacao.Campo_Corporate
-            Dispatcher.Invoke(Sub()
-                                  Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Dono, Nothing, "", TextAlignment.Center, False, True, False)
-                                  btnImprimir.IsEnabled = True
-                              End Sub)
-
-        Catch ex As Excecoes.Validacao.Campo_Incorreto
-            Dispatcher.Invoke(Sub()
-                                  Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Dono, Nothing, "", TextAlignment.Center, False, True, False)
-                                  btnImprimir.IsEnabled = True
-                              End Sub)
-
-        Catch ex As Exception
-            Dispatcher.Invoke(Sub()
-                                  Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Erro", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Dono, Nothing, "", TextAlignment.Center, False, True, False)
-                                  btnImprimir.IsEnabled = True
-                              End Sub)
-        End Try
-    End Sub
-
     ''' <summary>
     ''' Every key is marked handled up front and released again in Case Else. P without Control,
     ''' or Ctrl+P while the button is disabled, is still swallowed. Ctrl+P prints only when
