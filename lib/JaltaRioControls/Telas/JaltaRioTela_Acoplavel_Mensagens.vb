@@ -55,4 +55,35 @@ Partial Public Class JaltaRioTela_Acoplavel
         End If
     End Sub
 
+    ''' <summary>Shows a required field left blank (a validation of an action), then gives the focus back to Dono, the field it names.</summary>
+    Public Sub MostrarAvisoCampoObrigatorio(Erro As S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco, Dono As Object)
+        Mostrar_Aviso(Erro.Message, "Atenção", MessageBoxImage.Warning, Dono)
+    End Sub
+
+    ''' <summary>Shows a field only the Corporate edition takes as given, then gives the focus back to Dono.</summary>
+    Public Sub MostrarAvisoCampoCorporate(Erro As S9_Excecao.Excecoes.Validacao.Campo_Corporate, Dono As Object)
+        Mostrar_Aviso(Erro.Message, "Atenção", MessageBoxImage.Warning, Dono)
+    End Sub
+
+    ''' <summary>Shows a field given wrong, then gives the focus back to Dono.</summary>
+    Public Sub MostrarAvisoCampoIncorreto(Erro As S9_Excecao.Excecoes.Validacao.Campo_Incorreto, Dono As Object)
+        Mostrar_Aviso(Erro.Message, "Atenção", MessageBoxImage.Warning, Dono)
+    End Sub
+
+    ''' <summary>Shows the error that stopped an action, then gives the focus back to Dono when there is one.</summary>
+    Public Sub MostrarErroGenerico(Erro As Exception, Dono As Object)
+        Mostrar_Aviso(Erro.Message, "Erro", MessageBoxImage.Error, Dono)
+    End Sub
+
+    Private Sub Mostrar_Aviso(Mensagem As String, Titulo As String, Imagem As MessageBoxImage, Dono As Object)
+        Dim Janela = Janela_Responsavel
+        If Janela Is Nothing Then
+            MessageBox.Show(Mensagem, Titulo, MessageBoxButton.OK, Imagem)
+        Else
+            MessageBox.Show(Janela, Mensagem, Titulo, MessageBoxButton.OK, Imagem)
+        End If
+        Dim Elemento = TryCast(Dono, UIElement)
+        If Elemento IsNot Nothing Then Elemento.Focus()
+    End Sub
+
 End Class
