@@ -218,6 +218,8 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Acompanhamento de Vendas", "Relatorio_Acompanhamento_Vendas", Function() New Tela_Rel_Acompanhamento_Venda)
         Entrada(SubMenu_Relatorios, "Contas a Pagar e Pagas", "Relatorio_Contas_Pagar_Pagas", Function() New Tela_Rel_Contas_A_Pagar_Pagas(S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorios_Contas.Analitico))
         Entrada(SubMenu_Relatorios, "Contas a Pagar e Pagas por Fornecedor", "Relatorio_Contas_Pagar_Pagas", Function() New Tela_Rel_Contas_A_Pagar_Pagas(S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorios_Contas.Sintetico))
+        Entrada(SubMenu_Relatorios, "Contas a Receber", "Relatorio_Contas_Receber_Recebidas", Function() New Tela_Rel_Contas_A_Receber_Recebidas(S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorios_Contas.Contas_A_Receber))
+        Entrada(SubMenu_Relatorios, "Contas Recebidas", "Relatorio_Contas_Receber_Recebidas", Function() New Tela_Rel_Contas_A_Receber_Recebidas(S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorios_Contas.Detalhado))
         Entrada(SubMenu_Relatorios, "Análise de Contas a Receber e Recebidas", "Relatorio_Analise_Contas_Receber", Function() New Tela_Rel_Analise_Contas_Recebidas_Receber)
         Entrada(SubMenu_Relatorios, "Metas de Vendas", "Relatorio_Metas_Vendas", Function() New Tela_Rel_Metas_Vendas(False))
         Entrada(SubMenu_Relatorios, "Acompanhar Minha Meta", "Relatorio_Metas_Vendas", Function() New Tela_Rel_Metas_Vendas(True))
