@@ -67,11 +67,11 @@ Public Class UC_Classes_Impostos_Imposto_COFINS
         Else
             ' Every item in the combo box must be a Fonte_Dados_COFINS, or CType throws an
             ' InvalidCastException.
-            Prepara_Interface(CType(ComboBox_CST_COFINS.SelectedItem, Fonte_Dados_COFINS).Configuracao)
+            Prepara_Interface(CType(ComboBox_CST_COFINS.SelectedItem, Fonte_Dados_PIS_COFINS).Configuracao)
         End If
     End Sub
 
-    Private Sub Prepara_Interface(Opcoes As Configuracoes_Tela_COFINS)
+    Private Sub Prepara_Interface(Opcoes As Configuracoes_Tela_PIS_COFINS)
 
         'Preenche os impostos relacionados
         Prepara_COFINS_Normal(Opcoes.Configuracao_Normal)
@@ -79,15 +79,15 @@ Public Class UC_Classes_Impostos_Imposto_COFINS
 
         ' The separator is 80 wide only when both panels are shown. Otherwise it collapses to 0 so
         ' a single panel sits flush.
-        If Opcoes.Configuracao_Normal.Exibir_COFINS And Opcoes.Configuracao_Substituicao.Exibir_COFINS Then
+        If Opcoes.Configuracao_Normal.Exibir_PIS_COFINS And Opcoes.Configuracao_Substituicao.Exibir_PIS_COFINS Then
             Separador_COFINS.Animar_Largura(Nothing, 80, Nothing, 200, 0, Nothing, True)
         Else
             Separador_COFINS.Animar_Largura(Nothing, 0, Nothing, 200, 0, Nothing, True)
         End If
     End Sub
 
-    Private Sub Prepara_COFINS_Normal(Configuracao_Normal As Configuracao_COFINS)
-        If Configuracao_Normal.Exibir_COFINS Then
+    Private Sub Prepara_COFINS_Normal(Configuracao_Normal As Configuracao_PIS_COFINS)
+        If Configuracao_Normal.Exibir_PIS_COFINS Then
 
             Grid_COFINS_Normal.Visibility = Windows.Visibility.Visible
             Grid_COFINS_Normal.Exibir(100, 0, Nothing, True)
@@ -106,12 +106,12 @@ Public Class UC_Classes_Impostos_Imposto_COFINS
 
         ' This runs after IsChecked is set, so a mandatory calculation keeps its forced state and
         ' the user cannot toggle it.
-        Calcula_COFINS_Normal.IsEnabled = Not Configuracao_Normal.Obrigar_COFINS
+        Calcula_COFINS_Normal.IsEnabled = Not Configuracao_Normal.Obrigar_PIS_COFINS
 
     End Sub
 
-    Private Sub Prepara_COFINS_Substituicao(Configuracao_Substituicao As Configuracao_COFINS)
-        If Configuracao_Substituicao.Exibir_COFINS Then
+    Private Sub Prepara_COFINS_Substituicao(Configuracao_Substituicao As Configuracao_PIS_COFINS)
+        If Configuracao_Substituicao.Exibir_PIS_COFINS Then
 
             Grid_COFINS_Substituicao.Visibility = Windows.Visibility.Visible
             Grid_COFINS_Substituicao.Exibir(100, 0, Nothing, True)
@@ -127,7 +127,7 @@ Public Class UC_Classes_Impostos_Imposto_COFINS
             Calcula_COFINS_Substituicao.IsChecked = False
         End If
 
-        Calcula_COFINS_Substituicao.IsEnabled = Not Configuracao_Substituicao.Obrigar_COFINS
+        Calcula_COFINS_Substituicao.IsEnabled = Not Configuracao_Substituicao.Obrigar_PIS_COFINS
     End Sub
 
 End Class

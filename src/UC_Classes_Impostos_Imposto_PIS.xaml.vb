@@ -81,12 +81,12 @@ Partial Public Class UC_Classes_Impostos_Imposto_PIS
             Grid_PIS_Normal.Ocultar(callback:=Sub() Grid_PIS_Normal.Visibility = System.Windows.Visibility.Collapsed)
             Grid_PIS_Substituicao.Ocultar(callback:=Sub() Grid_PIS_Substituicao.Visibility = System.Windows.Visibility.Collapsed)
         Else
-            Prepara_Interface(CType(ComboBox_CST_PIS.SelectedItem, S9_Classes.Fonte_Dados_PIS).Configuracao)
+            Prepara_Interface(CType(ComboBox_CST_PIS.SelectedItem, S9_Classes.Fonte_Dados_PIS_COFINS).Configuracao)
         End If
 
     End Sub
 
-    Private Sub Prepara_Interface(ByVal Opcoes As S9_Classes.Configuracoes_Tela_PIS)
+    Private Sub Prepara_Interface(ByVal Opcoes As S9_Classes.Configuracoes_Tela_PIS_COFINS)
 
         Prepara_PIS_Normal(Opcoes.Configuracao_Normal)
 
@@ -94,7 +94,7 @@ Partial Public Class UC_Classes_Impostos_Imposto_PIS
 
         ' The separator opens to 80 only when both sections show, giving 210 + 80 + 340 = 630 wide
         ' in total.
-        If Opcoes.Configuracao_Normal.Exibir_PIS And Opcoes.Configuracao_Substituicao.Exibir_PIS Then
+        If Opcoes.Configuracao_Normal.Exibir_PIS_COFINS And Opcoes.Configuracao_Substituicao.Exibir_PIS_COFINS Then
             Separador_PIS.Animar_Largura(Nothing, CType(80, System.Nullable(Of Integer)), Nothing, 200)
         Else
             Separador_PIS.Animar_Largura(Nothing, CType(0, System.Nullable(Of Integer)), Nothing, 200)
@@ -102,9 +102,9 @@ Partial Public Class UC_Classes_Impostos_Imposto_PIS
 
     End Sub
 
-    Private Sub Prepara_PIS_Normal(ByVal Configuracao_Normal As S9_Classes.Configuracao_PIS)
+    Private Sub Prepara_PIS_Normal(ByVal Configuracao_Normal As S9_Classes.Configuracao_PIS_COFINS)
 
-        If Configuracao_Normal.Exibir_PIS Then
+        If Configuracao_Normal.Exibir_PIS_COFINS Then
 
             Grid_PIS_Normal.Visibility = System.Windows.Visibility.Visible
             Grid_PIS_Normal.Exibir(callback:=Nothing)
@@ -124,13 +124,13 @@ Partial Public Class UC_Classes_Impostos_Imposto_PIS
         End If
 
         ' Runs after IsChecked is set, so a mandatory section is locked in the state chosen above.
-        Calcula_PIS_Normal.IsEnabled = Not Configuracao_Normal.Obrigar_PIS
+        Calcula_PIS_Normal.IsEnabled = Not Configuracao_Normal.Obrigar_PIS_COFINS
 
     End Sub
 
-    Private Sub Prepara_PIS_Substituicao(ByVal Configuracao_Substituicao As S9_Classes.Configuracao_PIS)
+    Private Sub Prepara_PIS_Substituicao(ByVal Configuracao_Substituicao As S9_Classes.Configuracao_PIS_COFINS)
 
-        If Configuracao_Substituicao.Exibir_PIS Then
+        If Configuracao_Substituicao.Exibir_PIS_COFINS Then
 
             Grid_PIS_Substituicao.Visibility = System.Windows.Visibility.Visible
             Grid_PIS_Substituicao.Exibir(callback:=Nothing)
@@ -147,7 +147,7 @@ Partial Public Class UC_Classes_Impostos_Imposto_PIS
 
         End If
 
-        Calcula_PIS_Substituicao.IsEnabled = Not Configuracao_Substituicao.Obrigar_PIS
+        Calcula_PIS_Substituicao.IsEnabled = Not Configuracao_Substituicao.Obrigar_PIS_COFINS
 
     End Sub
 #End Region
