@@ -61,11 +61,7 @@ Public Class Classe_Movimento_Envio_Email_NFe
         Get
             If _Lista_Contatos_Cli_For Is Nothing Then
                 Dim Nota = _Controlador_NFe.Item_Selecionado
-                Dim Ordem_Cli_For As Integer = If(Nota Is Nothing, 0, Nota.Ordem_Cli_For)
-                Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
-                    _Lista_Contatos_Cli_For = New ObservableCollection(Of Cli_For_Contatos)(
-                        Contexto.Set(Of Cli_For_Contatos)().AsNoTracking().Where(Function(C) C.Ordem_Cli_For = Ordem_Cli_For).OrderBy(Function(C) C.Ordem).ToList())
-                End Using
+                _Lista_Contatos_Cli_For = Contatos_Cli_For(If(Nota Is Nothing, 0, Nota.Ordem_Cli_For))
             End If
             Return _Lista_Contatos_Cli_For
         End Get

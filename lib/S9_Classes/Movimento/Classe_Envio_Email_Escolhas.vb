@@ -74,4 +74,12 @@ Public MustInherit Class Classe_Envio_Email_Escolhas
         End Set
     End Property
 
+    ''' <summary>The contacts of a customer or supplier, in their order.</summary>
+    Protected Shared Function Contatos_Cli_For(Ordem_Cli_For As Integer) As System.Collections.ObjectModel.ObservableCollection(Of Cli_For_Contatos)
+        Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+            Return New System.Collections.ObjectModel.ObservableCollection(Of Cli_For_Contatos)(
+                Contexto.Set(Of Cli_For_Contatos)().AsNoTracking().Where(Function(C) C.Ordem_Cli_For = Ordem_Cli_For).OrderBy(Function(C) C.Ordem).ToList())
+        End Using
+    End Function
+
 End Class
