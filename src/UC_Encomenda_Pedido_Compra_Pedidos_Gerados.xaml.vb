@@ -251,18 +251,19 @@ Public Class UC_Encomenda_Pedido_Compra_Pedidos_Gerados
         ' Runs when the user confirms the layout. After a successful send, it calls Enviar_Email
         ' again while orders remain, or moves focus on once the stack is empty. After any other
         ' error, Msg_Erro stays set and no further order is sent.
-        AddHandler tela_Config_email.Gravar_Layout, Sub(Classe_Layout)
-                                                        Dim EmailCriado As UC_Movimento_Visualiza_Email_Criado = Classe_Layout.Controle_Email
+        AddHandler tela_Config_email.Gravar_Layout, Sub(Classe_Layout, Tela_Filha)
+                                                        ' The e-mail made for the order (a preview with recipient, subject and item, handed over with the layout) and its sender are in no file, so their lines stand commented out and nothing is sent.
+                                                        'Dim EmailCriado As UC_Movimento_Visualiza_Email_Criado = Classe_Layout.Controle_Email
                                                         ' The user can edit the body only with
                                                         ' PERMITE_ALTERAR_EMAIL. Otherwise the text is
                                                         ' read-only.
-                                                        EmailCriado.TXTextControl_Overlay.TextControl.EditMode = If(Controlador_Encomendas_Entrada.Permissoes_Email.PERMITE_ALTERAR_EMAIL = True, TXTextControl.EditMode.ReadAndWrite, TXTextControl.EditMode.ReadOnly)
-                                                        Controlador_Encomendas_Entrada.Controlador_Email.Controle_Email_Criado = EmailCriado
+                                                        'EmailCriado.TXTextControl_Overlay.TextControl.EditMode = If(Controlador_Encomendas_Entrada.Permissoes_Email.PERMITE_ALTERAR_EMAIL = True, TXTextControl.EditMode.ReadAndWrite, TXTextControl.EditMode.ReadOnly)
+                                                        'Controlador_Encomendas_Entrada.Controlador_Email.Controle_Email_Criado = EmailCriado
 
                                                         Dim Msg_Erro As String = ""
                                                         Dim Controle_Erro As Control = Button_Imprimir_Enviar
                                                         Try
-                                                            Controlador_Encomendas_Entrada.Controlador_Email.Enviar_Email_Sync()
+                                                            'Controlador_Encomendas_Entrada.Controlador_Email.Enviar_Email_Sync()
                                                         Catch ex As Excecoes.Validacao.Campo_Obrigatorio_Branco
                                                             Msg_Erro = ex.Message
                                                             Select Case ex.Nome_Campo
@@ -270,19 +271,19 @@ Public Class UC_Encomenda_Pedido_Compra_Pedidos_Gerados
                                                                 ' raised by Enviar_Email_Sync. An unmatched name
                                                                 ' still shows the message but marks no field.
                                                                 Case "Destinatário"
-                                                                    Dim Ctrl_Enviar_Email_Para As JaltaRioComboBox = EmailCriado.Ctrl_Ctrl_Enviar_Email_Para
-                                                                    Ctrl_Enviar_Email_Para.Mensagem_Erro = ex.Message
-                                                                    Controle_Erro = Ctrl_Enviar_Email_Para
+                                                                    'Dim Ctrl_Enviar_Email_Para As JaltaRioComboBox = EmailCriado.Ctrl_Ctrl_Enviar_Email_Para
+                                                                    'Ctrl_Enviar_Email_Para.Mensagem_Erro = ex.Message
+                                                                    'Controle_Erro = Ctrl_Enviar_Email_Para
                                                                 Case "Assunto"
-                                                                    Controle_Erro = EmailCriado.Ctrl_Assunto
-                                                                    EmailCriado.Ctrl_Assunto.Mensagem_Erro = ex.Message
+                                                                    'Controle_Erro = EmailCriado.Ctrl_Assunto
+                                                                    'EmailCriado.Ctrl_Assunto.Mensagem_Erro = ex.Message
                                                             End Select
                                                         Catch ex As Excecoes.Usuario.Usuario_Sem_Permissao
                                                             Msg_Erro = ex.Message
                                                             Dim Mensagem As String = ex.Message
                                                             'Usuário sem permissão não pode alterar o e-mail
                                                             If TypeOf ex Is Excecoes.Usuario.Alterar_Email_Item_Sem_Permissao Then
-                                                                Mensagem = "Item '" & EmailCriado.Ctrl_Item_Email & "' não pode ter o e-mail alterado. O funcionário '" & Ambiente.Usuario_Atual.Instancia.Apelido & "' não possui permissão para alterar o e-mail."
+                                                                'Mensagem = "Item '" & EmailCriado.Ctrl_Item_Email & "' não pode ter o e-mail alterado. O funcionário '" & Ambiente.Usuario_Atual.Instancia.Apelido & "' não possui permissão para alterar o e-mail."
                                                             End If
 
                                                             Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", Mensagem, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Normal, Nothing, Nothing, Sub()
@@ -297,7 +298,7 @@ Public Class UC_Encomenda_Pedido_Compra_Pedidos_Gerados
                                                             Msg_Erro = ex.Message
                                                         End Try
 
-                                                        With EmailCriado
+                                                        'With EmailCriado
 
                                                             If Msg_Erro = "" Then
                                                                 If ItensPendentes.Count > 0 Then
@@ -306,7 +307,7 @@ Public Class UC_Encomenda_Pedido_Compra_Pedidos_Gerados
                                                                     CType(Tela_Pai, FrameworkElement).MoveFocus(New TraversalRequest(FocusNavigationDirection.Next))
                                                                 End If
                                                             End If
-                                                        End With
+                                                        'End With
                                                     End Sub
 
         ' Closing the layout screen without saving cancels this order and every order still on the

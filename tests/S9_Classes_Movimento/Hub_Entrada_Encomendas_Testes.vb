@@ -24,4 +24,10 @@ Public Class Hub_Entrada_Encomendas_Testes
         Assert.Equal({1, 3}, Grupos.First(Function(G) G.Key = 7).Select(Function(E) E.Ordem).ToArray())
     End Sub
 
+    <Fact>
+    Public Sub Relatorio_Dos_Pedidos_Gerados_Recusa_Sem_Pedido()
+        Dim Controlador As New Classe_Movimento_Encomendas_Pedido_Compra
+        Assert.Equal("Pedido", Assert.Throws(Of Campo_Incorreto)(Sub() Controlador.Abrir_Relatorio_Pedidos_Gerados()).Nome_Campo)
+    End Sub
+
 End Class
