@@ -225,4 +225,50 @@ Public Class View_Financeiro_Contas_Busca_Conta_Caderno
         End Set
     End Property
 
+    ''' <summary>The customer's code and name (read by the maintenance's search through Ordem_Cli_For; not kept).</summary>
+    Private _Codigo_Cliente As String
+    <System.ComponentModel.DataAnnotations.Schema.NotMapped>
+    Public Property Codigo_Cliente As String
+        Get
+            Return _Codigo_Cliente
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_Cliente, value)
+        End Set
+    End Property
+
+    Private _Nome_Cliente As String
+    <System.ComponentModel.DataAnnotations.Schema.NotMapped>
+    Public Property Nome_Cliente As String
+        Get
+            Return _Nome_Cliente
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Cliente, value)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The name of the cash register of the sale the entry came from (read by the maintenance's search through the
+    ''' register order of the exit movement's settlement; not kept).
+    ''' </summary>
+    Private _Descricao_Caixa As String
+    <System.ComponentModel.DataAnnotations.Schema.NotMapped>
+    Public Property Descricao_Caixa As String
+        Get
+            Return _Descricao_Caixa
+        End Get
+        Set(value As String)
+            SetProperty(_Descricao_Caixa, value)
+        End Set
+    End Property
+
+    ''' <summary>The value of the entry as an account: its value (a tab entry has no interest, fine or discount).</summary>
+    <System.ComponentModel.DataAnnotations.Schema.NotMapped>
+    Public ReadOnly Property Valor_Total As Decimal
+        Get
+            Return Valor_Base
+        End Get
+    End Property
+
 End Class

@@ -602,6 +602,16 @@ Public Class Classe_Financeiro_Contas_Configuracoes_v2
         End Set
     End Property
 
+    ''' <summary>The account book maintenance shows the column of the product's complement.</summary>
+    Public Property EXIBE_COLUNA_COMPLEMENTO_PRODUTO As Boolean
+        Get
+            Return CBool(Valor("EXIBE_COLUNA_COMPLEMENTO_PRODUTO", False))
+        End Get
+        Set(value As Boolean)
+            Definir("EXIBE_COLUNA_COMPLEMENTO_PRODUTO", value)
+        End Set
+    End Property
+
 #End Region
 
 #Region "Gravação"
