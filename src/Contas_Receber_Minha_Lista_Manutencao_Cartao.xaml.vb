@@ -20,7 +20,7 @@ Partial Public Class Tela_Financeiro_Minha_Lista_Manutencao
 	''' </summary>
 	Private Async Sub Botao_Imprimir_Click(sender As Object, e As RoutedEventArgs) Handles Botao_Imprimir.Click
 		Dim _Boleto As New Classe_Controle_Texto_Boleto
-		Await _Boleto.Imprimir_Boleto(Tela_Raiz, Tela_Em_Si, sender, e)
+		Await _Boleto.Imprimir_Boleto(Tela_Raiz, Tela_Em_Si, Linhas_Boletos, sender)
 	End Sub
 
 
