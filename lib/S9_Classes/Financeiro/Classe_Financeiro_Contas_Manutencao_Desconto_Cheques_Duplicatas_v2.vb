@@ -12,6 +12,18 @@ Public Class Classe_Financeiro_Contas_Manutencao_Desconto_Cheques_Duplicatas_v2
         MyBase.New(Tipo_RecPag, Tela_Origem)
     End Sub
 
+    Private _Permissoes As Permissoes_Desconto_Cheques_Duplicatas
+
+    ''' <summary>How the employee logged in may take the discount (read on first use).</summary>
+    Public ReadOnly Property Permissoes As Permissoes_Desconto_Cheques_Duplicatas
+        Get
+            If _Permissoes Is Nothing Then
+                _Permissoes = New Permissoes_Desconto_Cheques_Duplicatas(If(S9_Ambiente.Ambiente.Usuario_Atual.Instancia Is Nothing, 0, CInt(S9_Ambiente.Ambiente.Usuario_Atual.Instancia.Ordem)))
+            End If
+            Return _Permissoes
+        End Get
+    End Property
+
     ''' <summary>
     ''' Discounts the titles chosen at the bank (Validar_Dados first): they become open discounted accounts of the
     ''' bank and its charges a payable. True when they were written. Abrir_Modal_Senha is the screen's concern.
