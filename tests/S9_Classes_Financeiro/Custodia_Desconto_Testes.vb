@@ -1,4 +1,5 @@
 Imports S9_Ambiente.Enumerador.Financeiro
+Imports S9_Classe_Dados
 Imports S9_Classes
 Imports S9_Excecao.Excecoes.Validacao
 Imports Xunit
@@ -22,6 +23,29 @@ Public Class Custodia_Desconto_Testes
 
         Controlador.Valor_Taxa_Reais = 500.01D
         Assert.Throws(Of Campo_Incorreto)(Sub() Controlador.Validar_Dados())
+    End Sub
+
+    Private Shared Function Cheques_Escolhidos(ParamArray Valores() As Decimal) As List(Of IFinanceiro_Contas)
+        Return Valores.Select(Function(V, I) CType(New View_Financeiro_Contas_Busca With {.Ordem = I + 1, .Valor_Total = V}, IFinanceiro_Contas)).ToList()
+    End Function
+
+    <Fact>
+    Public Sub Custodia_Dos_Cheques_Escolhidos_Limita_A_Tarifa_Ao_Valor_Deles()
+        Dim Controlador As New Classe_Financeiro_Contas_Manutencao_Custodia_Cheques_v2(Pagar_Receber.Receber, Tela_De_Origem.Custodia) With {.Valor_Total = 1000D, .Valor_Taxa_Reais = 150D}
+        Controlador.Detalhe_Cli_For.Desabilita_Buscas = True
+        Controlador.Detalhe_Cli_For.Valor_Salvar = 8
+        Controlador.Detalhe_Conta_Bancaria.Desabilita_Buscas = True
+        Controlador.Detalhe_Conta_Bancaria.Valor_Salvar = 2
+        Controlador.Detalhe_Plano_Contas3_Conta_Pagar.Desabilita_Buscas = True
+        Controlador.Detalhe_Plano_Contas3_Conta_Pagar.Valor_Salvar = 31
+        Assert.Throws(Of Campo_Incorreto)(Sub() Controlador.Custodiar_Cheques_Selecionados(Cheques_Escolhidos(60D, 40D)))
+        Assert.Equal(100D, Controlador.Valor_Total)
+    End Sub
+
+    <Fact>
+    Public Sub Desconto_Das_Contas_Escolhidas_Vai_Ao_Banco_E_Nao_Ao_Recebimento()
+        Dim Controlador As New Classe_Financeiro_Contas_Manutencao_Desconto_Cheques_Duplicatas_v2(Pagar_Receber.Receber, Tela_De_Origem.Custodia)
+        Assert.Equal("Fornecedor", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Controlador.Receber(Cheques_Escolhidos(80D), True)).Nome_Campo)
     End Sub
 
 End Class
