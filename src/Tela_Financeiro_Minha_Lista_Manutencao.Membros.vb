@@ -31,7 +31,6 @@ Partial Public Class Tela_Financeiro_Minha_Lista_Manutencao
 
     Protected WithEvents Botao_Imprimir As Button
     Protected WithEvents Botao_Email As Button
-    Protected WithEvents Botao_Colunas As Button
 
     ''' <summary>The maintenance controller of the screen (the one passed to the constructor).</summary>
     Public ReadOnly Property Controlador_Dados As Classe_Financeiro_Contas_Manutencao_v2
@@ -100,8 +99,6 @@ Partial Public Class Tela_Financeiro_Minha_Lista_Manutencao
         Mostrar_Minha_Lista = True
         Adicionar_Botoes_Sobre_Lista()
 
-        AddHandler Me.PreviewKeyDown, AddressOf Tela_PreviewKeyDown
-
         _Tela_Busca = Instanciar_Tela_Busca(Me.Controlador.Controlador_Dados, Me.Tela_Raiz, Me.Tela_Em_Si)
         Configurar_Filtro(_Tela_Busca)
 
@@ -113,17 +110,14 @@ Partial Public Class Tela_Financeiro_Minha_Lista_Manutencao
     Private Sub Adicionar_Botoes_Sobre_Lista()
         Botao_Imprimir = New Button With {.Content = "Imprimir", .Margin = New Thickness(0, 2, 4, 0)}
         Botao_Email = New Button With {.Content = "E-mail", .Margin = New Thickness(0, 2, 4, 0)}
-        Botao_Colunas = New Button With {.Content = "Colunas", .Margin = New Thickness(0, 2, 4, 0)}
+        Dim Botao_Colunas As New Button With {.Content = "Colunas", .Margin = New Thickness(0, 2, 4, 0)}
+        AddHandler Botao_Colunas.Click, AddressOf Bt_Colunas_Click
         Dim Painel As New StackPanel With {.Orientation = Orientation.Horizontal}
         Painel.Children.Add(Botao_Imprimir)
         Painel.Children.Add(Botao_Email)
         Painel.Children.Add(Botao_Colunas)
         Me.UserControl_Pequeno_Sobre_Botoes.Children.Add(Painel)
         Me.UserControl_Pequeno_Sobre_Botoes.Visibility = Visibility.Visible
-    End Sub
-
-    Private Sub Botao_Colunas_Click(sender As Object, e As RoutedEventArgs) Handles Botao_Colunas.Click
-        Bt_Colunas_Click(sender, e)
     End Sub
 
 #End Region
@@ -185,6 +179,7 @@ Partial Public Class Tela_Financeiro_Minha_Lista_Manutencao
             Me._Formas_Recebimento.Controlador.Insere_Conta_Forma_Pagamento(Me.Controlador.Lista_Selecionados)
             Me.Configura_Recebimento_Pagamento(Observable.ToObservableCollection(Of IFinanceiro_Contas)(Me.Controlador.Lista_Selecionados))
             AddHandler Me._Formas_Recebimento.Confirmou, Async Sub() Await Formas_Recebimento_Confirmou()
+            AddHandler Me._Formas_Recebimento.PreviewKeyDown, AddressOf Tela_PreviewKeyDown
             AddHandler Me._Formas_Recebimento.Cancelou, Sub() Modulo_Animacoes.Ocultar_Tela(Me._Formas_Recebimento, CallBack:=Sub() Me.B_Receber.Focus())
             Modulo_Animacoes.Exibir_Tela(Me._Formas_Recebimento, Me.Tela_Raiz, Me.Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
         Catch ex As Exception
