@@ -197,7 +197,7 @@ Partial Public Class Tela_Financeiro_Minha_Lista_Manutencao
 #Region "Recebimento / Pagamento"
 
     ''' <summary>The forms of payment the maintenance settings allow, on the receipt/payment screen of the action.</summary>
-    Protected Overridable Sub Configura_Recebimento_Pagamento(Lista_Selecionada As ObservableCollection(Of IFinanceiro_Contas))
+    Protected Overridable Overloads Sub Configura_Recebimento_Pagamento(Lista_Selecionada As ObservableCollection(Of IFinanceiro_Contas))
         Dim Manutencao = Me.Controlador_Dados.Configuracoes_Manutencao
         With Me._Formas_Recebimento.Controlador.Configuracoes
             .Permite_Dinheiro = Manutencao.Permite_Dinheiro
@@ -215,6 +215,11 @@ Partial Public Class Tela_Financeiro_Minha_Lista_Manutencao
         End With
         Me._Formas_Recebimento.Exibe_Grid_Data_Quitacao = True
         Me._Formas_Recebimento.Controlador.Data_Recebimento_Pagamento = Me.Controlador_Dados.Data_Quitacao
+    End Sub
+
+    ''' <summary>The forms of payment for the accounts chosen, given as a plain list.</summary>
+    Protected Overloads Sub Configura_Recebimento_Pagamento(Lista_Selecionada As IEnumerable(Of IFinanceiro_Contas))
+        Me.Configura_Recebimento_Pagamento(New ObservableCollection(Of IFinanceiro_Contas)(Lista_Selecionada))
     End Sub
 
     ''' <summary>
