@@ -1,7 +1,7 @@
 Namespace Enumerador.Financeiro
 
     Public Enum Colunas_Minha_Lista_Manutencao
-        VALOR_DEV_REC
+        VALOR_DEV_REC = 16
         DATA_DEV_REC
         FATURA_DUP
         BOLETO
