@@ -24,4 +24,14 @@ Public Module Modulo_Cursor
         Elemento.Dispatcher.BeginInvoke(DispatcherPriority.ApplicationIdle, New Action(Sub() Mouse.OverrideCursor = Anterior))
     End Sub
 
+    ''' <summary>The busy mouse pointer over the element (a screen) until AUTIL_Cursor_Default.</summary>
+    Public Sub AUTIL_Cursor_Wait(Elemento As System.Windows.FrameworkElement)
+        Elemento.Cursor = Cursors.Wait
+    End Sub
+
+    ''' <summary>The element's own mouse pointer again.</summary>
+    Public Sub AUTIL_Cursor_Default(Elemento As System.Windows.FrameworkElement)
+        Elemento.Cursor = Nothing
+    End Sub
+
 End Module
