@@ -125,7 +125,7 @@ Partial Public Class Tela_ProdServ
                     ' The match against the FCI unit list is plain string equality, so case and
                     ' spelling must be exact, as the message below tells the user.
                     Dim Itens As Integer = (From c In Enumerador.Listas.Geral.Lista_Unidade_Vendas_FCI
-                                            Where c.Nome = Controlador_Produtos.Detalhe_Unidade_Venda.Valor_Salvar).Count
+                                            Where c.Nome = Controlador_Produtos.Detalhe_Unidade_Venda.Valor_Chave).Count
 
                     ' This is a warning only. e.Ocorreu_Erro is not set, so the save continues
                     ' after OK.
