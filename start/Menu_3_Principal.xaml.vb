@@ -299,6 +299,7 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Encomendas", "Relatorio_Encomendas", Function() New Tela_Rel_Encomendas)
         Entrada(SubMenu_Relatorios, "Extratos de Clientes e Fornecedores", "Relatorio_Documentos", Function() New Tela_Rel_Documentos)
         Entrada(SubMenu_Relatorios, "Produtos a Comprar", "Relatorio_Produtos_Comprar", Function() New Tela_Rel_Produtos_Comprar)
+        Entrada(SubMenu_Relatorios, "Produtos a Comprar por Demanda", "Relatorio_Produtos_Comprar_Demanda", Function() New Tela_Rel_Produtos_Comprar_Demanda)
         Entrada(SubMenu_Relatorios, "Produtos sem Movimentação", "Relatorio_Produtos_Sem_Movimentacao", Function() New Tela_Rel_Produtos_Sem_Movimentacao)
         Entrada(SubMenu_Relatorios, "Catálogo de Produtos", "Relatorio_Catalogo", Function() New Tela_Rel_Prod_Serv_Catalogo)
         Entrada(SubMenu_Relatorios, "Acompanhamento de Estoque de Terceiros", "Relatorio_Acompanhamento_Estoque", Function() New Tela_Rel_Acompanhamento_Estoque)
