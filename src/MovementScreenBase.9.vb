@@ -396,6 +396,10 @@ Partial Public MustInherit Class MovementScreenBase
         Return True
     End Function
 
+    ''' <summary>A pre-sale or DAV made the fiscal sale; the base screen makes none.</summary>
+    Protected Overridable Sub Transforma_Movimento_Em_Venda_Fiscal()
+    End Sub
+
     ''' <summary>The screens shown once a movement starts: its items tab, or the customer's data when the screen asks for them first.</summary>
     Protected Overridable Sub Exibir_Telas_Apos_Iniciar_Movimento()
         Aumentar_Aba(Abas_Movimento.Prod_Serv)

@@ -65,6 +65,9 @@ Public Class Classe_ProdServ_Pesquisa_Avancada
         End Get
     End Property
 
+    ''' <summary>The fiscal sale's settings of the search (tax class for an operation and a state).</summary>
+    Public ReadOnly Property Configuracao_Busca As New Configuracao_Busca_Prod_Serv
+
     ''' <summary>The result layout in use.</summary>
     Public Property Template_Atual As String = ""
 

@@ -22,6 +22,9 @@ Public Interface IImpressorasFiscais
 
     ReadOnly Property MFD_Adicional As String
 
+    ''' <summary>The printer's clock.</summary>
+    ReadOnly Property Data_Hora As Date
+
     ''' <summary>Whether the printer answers; Exibir_Mensagem tells the user when it does not.</summary>
     Function Verifica_Comunicacao(Optional Exibir_Mensagem As Boolean = True) As Boolean
 

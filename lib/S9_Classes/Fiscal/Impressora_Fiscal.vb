@@ -64,6 +64,12 @@ Public Class Impressora_Fiscal
         End Get
     End Property
 
+    Public ReadOnly Property Data_Hora As Date Implements IImpressorasFiscais.Data_Hora
+        Get
+            Throw New ImpressoraFiscalException(SEM_IMPRESSORA)
+        End Get
+    End Property
+
     Public Function Verifica_Comunicacao(Optional Exibir_Mensagem As Boolean = True) As Boolean Implements IImpressorasFiscais.Verifica_Comunicacao
         Estado_Impressora = Fiscal_Estado_ECF.SEM_COMUNICACAO
         If Exibir_Mensagem Then S9_Funcoes.Dialogo_Modal.Mostrar("Impressora Fiscal", SEM_IMPRESSORA, Nothing)
