@@ -19,4 +19,13 @@ Public Class Venda_Fiscal_Testes
         Assert.False(Venda.Cupom_Totalizado)
     End Sub
 
+    <Fact>
+    Public Sub Danfe_Da_Venda_NFCe_Fiscal_So_Com_NFCe_Emitida()
+        Dim Documentos = (New Classe_Movimento_Saida_Tela_Saida_NFCe_Fiscal).Controlador_Documentos_Fiscais
+        Documentos.Inicia_Lista_Nao_Editavel({New Movimento_Documentos_Fiscais With {.Modelo = "2D"}})
+        Assert.False(Documentos.Tem_Documento("65"))
+        Documentos.Inicia_Lista_Nao_Editavel({New Movimento_Documentos_Fiscais With {.Modelo = "65"}}, True)
+        Assert.True(Documentos.Tem_Documento("65"))
+    End Sub
+
 End Class
