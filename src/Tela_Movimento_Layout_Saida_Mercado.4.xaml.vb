@@ -249,8 +249,13 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 #Region "_UC_Recebimento_Pagamento_Confirmou"
 
     Private Sub _UC_Recebimento_Pagamento_Confirmou() Handles _UC_Recebimento_Pagamento.Confirmou
+        Confirmou_Recebimento_Pagamento()
         ' Saving starts as the callback after the payment panel finishes hiding, not at once.
         Ocultar_Tela(_UC_Recebimento_Pagamento, 300, 0, True, AddressOf ShowSavingAndSave, False, Nothing)
+    End Sub
+
+    ''' <summary>The receipt was confirmed, before the sale is saved; the base screen does nothing more.</summary>
+    Protected Overridable Sub Confirmou_Recebimento_Pagamento()
     End Sub
 
 #End Region

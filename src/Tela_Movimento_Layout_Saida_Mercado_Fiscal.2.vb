@@ -19,7 +19,7 @@ Public Class Tela_Movimento_Layout_Saida_Mercado_Fiscal
             End If
             ' The receipt is totalled with the summed discount before the line is saved.
             Controlador_Movimento.Totaliza_Cupom_Fiscal(Controlador_Movimento.Linha.Desconto_Valor_Somado)
-            Await CType(Controlador_Movimento, Classe_Movimento_Saida_Tela_Saida).Gravar_Linha()
+            CType(Controlador_Movimento, Classe_Movimento_Saida_Tela_Saida).Gravar_Linha()
         End If
         ' Runs only after the save finishes, and is skipped if the ECF check throws.
         MyBase.Depois_Calcula_Acrescimo_Desconto()

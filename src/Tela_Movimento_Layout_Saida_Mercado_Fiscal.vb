@@ -161,7 +161,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado_Fiscal
                                                      End Sub
 
         AddHandler Botoes_Adicionais.Cancelar_PV, Sub(Item_Selecionado As View_Movimento_Pesquisa)
-                                                      Dim Controlador_Cancelar As Classe_Movimento_Saida_Tela_Saida_Fiscal_Cancelar_PV = DirectCast(Controlador_Movimento, Classe_Movimento_Saida_Tela_Saida_Fiscal_Cancelar_PV)
+                                                      Dim Controlador_Cancelar As New Classe_Movimento_Saida_Tela_Saida_Fiscal_Cancelar_PV
                                                       Dim Controlador_Operacoes_Venda As New Classe_Operacoes
                                                       ' Loads the selected pre-sale and its payment lines.
                                                       ' The configured fiscal sale operation must then

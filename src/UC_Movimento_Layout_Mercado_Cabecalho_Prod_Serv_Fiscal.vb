@@ -67,10 +67,10 @@ Public Class UC_Movimento_Layout_Mercado_Cabecalho_Prod_Serv_Fiscal
 
         Configura_Filtro_Prod_Serv(hci)
 
-        hci.UC_Botoes_Adicionais.Detalhe_Estoque.Visibility = Windows.Visibility.Collapsed
-        hci.UC_Botoes_Adicionais.Consulta_Detalhada.Visibility = Windows.Visibility.Collapsed
-        hci.UC_Botoes_Adicionais.Observacoes.Visibility = Windows.Visibility.Collapsed
-        hci.UC_Botoes_Adicionais.Encomenda.Visibility = Windows.Visibility.Collapsed
+        DirectCast(hci.UC_Botoes_Adicionais, UC_ProdServ_Busca_Avancada_Botoes_Adicionais).Detalhe_Estoque.Visibility = Windows.Visibility.Collapsed
+        DirectCast(hci.UC_Botoes_Adicionais, UC_ProdServ_Busca_Avancada_Botoes_Adicionais).Consulta_Detalhada.Visibility = Windows.Visibility.Collapsed
+        DirectCast(hci.UC_Botoes_Adicionais, UC_ProdServ_Busca_Avancada_Botoes_Adicionais).Observacoes.Visibility = Windows.Visibility.Collapsed
+        DirectCast(hci.UC_Botoes_Adicionais, UC_ProdServ_Busca_Avancada_Botoes_Adicionais).Encomenda.Visibility = Windows.Visibility.Collapsed
 
         ' When kept, the screen reopens on the previous search text and page. Otherwise it
         ' starts on page 0 from the text typed in the header, and that text becomes the

@@ -28,4 +28,13 @@ Public Class Venda_Fiscal_Testes
         Assert.True(Documentos.Tem_Documento("65"))
     End Sub
 
+    <Fact>
+    Public Sub Venda_Fiscal_Do_Balcao_Sem_Cupom_Nao_Pede_Para_Cancelar()
+        Dim Venda As New Classe_Movimento_Saida_Tela_Saida_Especial_Fiscal(S9_Ambiente.Enumerador.Movimento.Telas.Telas_Movimento.Saida_ECF)
+        Dim Perguntou As Boolean = False
+        AddHandler Venda.Antes_Cancela_Cupom_Fiscal, Sub(ByRef Continuar As Boolean) Perguntou = True
+        Assert.True(Venda.Cancela_Cupom_Fiscal())
+        Assert.False(Perguntou)
+    End Sub
+
 End Class
