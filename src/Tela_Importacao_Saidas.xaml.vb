@@ -26,15 +26,15 @@ Public Class Tela_Importacao_Saidas
     End Sub
 
     ''' <summary>
-    ''' Async Sub keeps the screen responsive; an exception from Prosseguir is raised on the UI
-    ''' thread.
+    ''' Async Sub keeps the screen responsive; Carregar_Tela shows an exception from Prosseguir
+    ''' as a warning.
     ''' </summary>
     Private Async Sub B_Prosseguir_Click(sender As Object, e As RoutedEventArgs) Handles B_Prosseguir.Click
-        Await _Controlador.Prosseguir()
+        Await Carregar_Tela()
     End Sub
 
     Private Async Sub B_Importar_Click(sender As Object, e As RoutedEventArgs) Handles B_Importar.Click
-        Await _Controlador.Importar()
+        Await Importar()
     End Sub
 
     Private Sub B_Cancelar_Click(sender As Object, e As RoutedEventArgs) Handles B_Cancelar.Click
