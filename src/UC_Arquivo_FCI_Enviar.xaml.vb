@@ -5,7 +5,7 @@ Imports S9_Utilitarios_Dados
 ''' <summary>
 ''' Dockable screen on the FCI file sending path, based on JaltaRioTela_Acoplavel.
 ''' </summary>
-Public Class AttachableScreen
+Partial Public Class AttachableScreen
     Inherits JaltaRioTela_Acoplavel
 
 End Class

@@ -13,6 +13,9 @@ Public Class Classe_Prod_Serv_FCI
     ''' <summary>The product whose FCI are searched (the movement item's product).</summary>
     Public Property Ordem_Prod_Serv As Integer
 
+    ''' <summary>Why the last save of the FCI maintenance failed; empty when it went well.</summary>
+    Public Property Mensagem_Erro As String = ""
+
     ''' <summary>
     ''' Searches into Lista the FCI of the product (Do_Produto; else of every product), those without a number too when
     ''' Incluir_Sem_Numero, newest first, and returns them; Novo_Contexto reads them in a fresh context (values changed elsewhere show).
