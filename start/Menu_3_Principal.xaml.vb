@@ -57,6 +57,7 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Movimento, "Acerto de Consignação - Entradas", "Consignacao_Acerto_Entrada", Function() New DockableScreen3(S9_Ambiente.Enumerador.Tipos_Operacao.Entrada))
         Entrada(Menu_Principal.Movimento, "Correção de Consignações", "Correcao_Consignacao", Function() New CorrecaoConsignacaoScreen)
         Entrada(Menu_Principal.Movimento, "FCI: Gerar Arquivo e Retorno", "Arquivo_FCI", Function() New FciFileScreen)
+        Entrada(Menu_Principal.Movimento, "FCI: Manutenção", "Manutencao_FCI", Function() New AttachableScreen)
         Entrada(Menu_Principal.Movimento, "Exportar Saídas", "Exportar_Saidas", Function() New Tela_Exportar_Saidas)
         Entrada(Menu_Principal.Movimento, "Importar Saídas", "Importar_Saidas", Function() New Tela_Importacao_Saidas)
         Entrada(SubMenu_Movimento_Entradas, "Entradas", "Entradas", Function() New Tela_Movimento_Entrada)
