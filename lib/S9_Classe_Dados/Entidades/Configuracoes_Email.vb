@@ -254,4 +254,15 @@ Public Class Configuracoes_Email
         End Set
     End Property
 
+    Private _Email_Pasta_Anexo_Boletos As String
+    ''' <summary>The folder the files attached to the e-mails are written to before sending.</summary>
+    Public Property Email_Pasta_Anexo_Boletos As String
+        Get
+            Return _Email_Pasta_Anexo_Boletos
+        End Get
+        Set(value As String)
+            SetProperty(_Email_Pasta_Anexo_Boletos, value)
+        End Set
+    End Property
+
 End Class

@@ -635,4 +635,16 @@ Public Class Filiais
         End Set
     End Property
 
+    ' The e-mail server the titles withdrawn from protest are sent with (chosen on the screen, not stored).
+    Private _Configuracao_Email_Retirar_Titulo As Configuracoes_Email
+    <System.ComponentModel.DataAnnotations.Schema.NotMapped>
+    Public Property Configuracao_Email_Retirar_Titulo As Configuracoes_Email
+        Get
+            Return _Configuracao_Email_Retirar_Titulo
+        End Get
+        Set(value As Configuracoes_Email)
+            SetProperty(_Configuracao_Email_Retirar_Titulo, value)
+        End Set
+    End Property
+
 End Class

@@ -297,4 +297,16 @@ Public Class View_Financeiro_Contas_Busca
         End Set
     End Property
 
+    ''' <summary>The row is among those chosen on the screen (not stored).</summary>
+    Private _Selecionado As Boolean
+    <System.ComponentModel.DataAnnotations.Schema.NotMapped>
+    Public Property Selecionado As Boolean
+        Get
+            Return _Selecionado
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Selecionado, value)
+        End Set
+    End Property
+
 End Class

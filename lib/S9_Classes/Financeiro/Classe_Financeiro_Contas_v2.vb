@@ -32,6 +32,8 @@ Public Class Classe_Financeiro_Contas_v2
     Public Property Leitura_Cheque As Boolean
     ''' <summary>The CMC-7 line or the account number typed for Pesquisa_Por_Codigo_Interno_De_Barras.</summary>
     Public Property Codigo_Digitavel As String
+    ''' <summary>The e-mail of the customer of the accounts listed, read by the screen that sends them.</summary>
+    Public Property Cliente_Email_Busca As String = ""
 
     Public ReadOnly Property Detalhe_Filial As New Detalhes_Sub_Tabela(Of Filiais, Financeiro_Contas)(Conexao_Atual, "Codigo", "Nome", "Ordem")
     Public ReadOnly Property Detalhe_Caixa As New Detalhes_Sub_Tabela(Of Caixas, Financeiro_Contas)(Conexao_Atual, "Codigo", "Nome", "Ordem")
