@@ -173,7 +173,7 @@ Partial Public Class TelaAcoplavelAuxiliar
                     ' the install log and the screen reset below are all skipped.
                     If Not IO.Directory.Exists(Controlador.Filial_Busca.Configuracao_Email_Retirar_Titulo.Email_Pasta_Anexo_Boletos) Then Throw New System.Exception("A pasta anexos do layout não existe, favor verificar!")
 
-                    Dim _Filial As Filial = Controlador.Config_Filial_Empresa.Filial
+                    Dim _Filial As Filiais = Ambiente.Filial_Atual.Instancia
                     ' The sender name comes from the branch of the "OUTROS" address complement, or
                     ' else the first complement. If the branch has no complements, the configured
                     ' branch is kept.
@@ -188,7 +188,7 @@ Partial Public Class TelaAcoplavelAuxiliar
 
                         ' The report gets only the rows marked Selecionado. The boolean argument
                         ' is True only when the company classifies values as Valor_Livre_Contabil.
-                        Dim r As New Relatorios.Titulos_Protesto.Protesto_Titulos_Cliente.Controlador(Controlador.Controlador_Financeiro_Contas, Controlador.Lista_Contas_Retirar_Protesto.Where(Function(f) f.Selecionado).ToList, Controlador.Filial_Busca.Configuracao_Email_Retirar_Titulo, Controlador.Config_Filial_Empresa.Filial, (JaltaRio_Funcoes.Ex_Enumeradores.Ler_Item(Of Enumerador.Formas_Classificar_Valores_Financeiro_Contas, String)(Controlador.Config_Empresa.Config_Financeiro.Conta_Forma_Classificar_Valores) = Enumerador.Formas_Classificar_Valores_Financeiro_Contas.Valor_Livre_Contabil), Controlador.Config_Empresa.Config_Financeiro.Conta_Meses_Imprimir_Previsao)
+                        Dim r As New Relatorios.Titulos_Protesto.Protesto_Titulos_Cliente.Controlador(Controlador.Controlador_Financeiro_Contas, Controlador.Lista_Contas_Retirar_Protesto.Where(Function(f) f.Selecionado).ToList, Controlador.Filial_Busca.Configuracao_Email_Retirar_Titulo, Ambiente.Filial_Atual.Instancia, (JaltaRio_Funcoes.Ex_Enumeradores.Ler_Item(Of Enumerador.Formas_Classificar_Valores_Financeiro_Contas, String)(Controlador.Config_Financeiro.Conta_Forma_Classificar_Valores) = Enumerador.Formas_Classificar_Valores_Financeiro_Contas.Valor_Livre_Contabil), Controlador.Config_Financeiro.Conta_Meses_Imprimir_Previsao)
 
                         ' The file is named after the report title. With folder "C:\Anexos" and
                         ' title "Aviso", this gives "C:\Anexos\Aviso.pdf". The path concatenation
@@ -237,7 +237,7 @@ Partial Public Class TelaAcoplavelAuxiliar
             Try
                 ' A failure to log is swallowed so that the screen reset below still runs after a
                 ' successful withdrawal.
-                Enviar_Email_Log_Instalacao(Descricao:="Retirar Protesto Títulos " & _Prefixo & ": Retirado!", Filial:=Controlador.Usuario_Logado.Filial_Padrao)
+                Enviar_Email_Log_Instalacao(Descricao:="Retirar Protesto Títulos " & _Prefixo & ": Retirado!", Filial:=Ambiente.Filial_Atual.Instancia.Ordem)
             Catch ex As Exception
             End Try
 
@@ -397,11 +397,11 @@ Partial Public Class TelaAcoplavelAuxiliar
                                                          End Sub
 
             ' Recebe o evento do Gravar
-            AddHandler Tela_Layout_Email.Gravar_Layout, Sub(Ordem_Layout As Integer)
+            AddHandler Tela_Layout_Email.Gravar_Layout, Sub(Layout As Configuracoes_Email_Layout, Tela_Filha As Boolean)
 
                                                             ' Keeps the order of the saved layout so the next
                                                             ' click opens it in edit mode.
-                                                            Controlador.Ordem_Layout_Email = Ordem_Layout
+                                                            Controlador.Ordem_Layout_Email = Layout.Ordem
 
                                                             Call New UiCallback(Sub()
                                                                                     'Pede o foco para o componente atual
@@ -428,9 +428,9 @@ Partial Public Class TelaAcoplavelAuxiliar
                                                          End Sub
 
             'Recebe o evento do Gravar
-            AddHandler Tela_Layout_Email.Gravar_Layout, Sub(Ordem_Layout As Integer)
+            AddHandler Tela_Layout_Email.Gravar_Layout, Sub(Layout As Configuracoes_Email_Layout, Tela_Filha As Boolean)
 
-                                                            Controlador.Ordem_Layout_Email = Ordem_Layout
+                                                            Controlador.Ordem_Layout_Email = Layout.Ordem
 
                                                             Call New UiCallback(Sub()
                                                                                     'Pede o foco para o componente atual
@@ -477,11 +477,11 @@ Partial Public Class TelaAcoplavelAuxiliar
                                                            End Sub
 
             'Recebe o evento do Gravar
-            AddHandler Tela_Servidor_Email.Gravar_Servidor, Sub(Ordem_Email As Integer)
+            AddHandler Tela_Servidor_Email.Gravar_Servidor, Sub(Servidor As Configuracoes_Email)
 
                                                                 ' Keeps the order of the saved server so the next
                                                                 ' click opens it in edit mode.
-                                                                Controlador.Ordem_Configuracao_Email = Ordem_Email
+                                                                Controlador.Ordem_Configuracao_Email = Servidor.Ordem
 
                                                                 Call New UiCallback(Sub()
                                                                                         'Pede o foco para o componente atual
@@ -508,9 +508,9 @@ Partial Public Class TelaAcoplavelAuxiliar
                                                            End Sub
 
             'Recebe o evento do Gravar
-            AddHandler Tela_Servidor_Email.Gravar_Servidor, Sub(Ordem_Email As Integer)
+            AddHandler Tela_Servidor_Email.Gravar_Servidor, Sub(Servidor As Configuracoes_Email)
 
-                                                                Controlador.Ordem_Configuracao_Email = Ordem_Email
+                                                                Controlador.Ordem_Configuracao_Email = Servidor.Ordem
 
                                                                 Call New UiCallback(Sub()
                                                                                         'Pede o foco para o componente atual

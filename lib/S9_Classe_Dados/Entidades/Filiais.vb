@@ -647,4 +647,26 @@ Public Class Filiais
         End Set
     End Property
 
+    ' The company name of the branch (the name the branch's e-mails go under).
+    Private _Razao_Social As String
+    Public Property Razao_Social As String
+        Get
+            Return _Razao_Social
+        End Get
+        Set(value As String)
+            SetProperty(_Razao_Social, value)
+        End Set
+    End Property
+
+    ' The address complements of the branch (its other addresses, each named by Nome_Localidade).
+    Private _Complementos_Endereco As ICollection(Of Filial_Complemento_Endereco) = New List(Of Filial_Complemento_Endereco)
+    Public Property Complementos_Endereco As ICollection(Of Filial_Complemento_Endereco)
+        Get
+            Return _Complementos_Endereco
+        End Get
+        Set(value As ICollection(Of Filial_Complemento_Endereco))
+            SetProperty(_Complementos_Endereco, value)
+        End Set
+    End Property
+
 End Class

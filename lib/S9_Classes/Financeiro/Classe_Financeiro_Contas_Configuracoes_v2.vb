@@ -362,6 +362,26 @@ Public Class Classe_Financeiro_Contas_Configuracoes_v2
         End Set
     End Property
 
+    ''' <summary>How the values of the accounts are classified (code of Formas_Classificar_Valores_Financeiro_Contas).</summary>
+    Public Property Conta_Forma_Classificar_Valores As String
+        Get
+            Return CStr(Valor("Conta_Forma_Classificar_Valores", ""))
+        End Get
+        Set(value As String)
+            Definir("Conta_Forma_Classificar_Valores", value)
+        End Set
+    End Property
+
+    ''' <summary>How many months of the open accounts ahead the account reports print as the forecast (0: none).</summary>
+    Public Property Conta_Meses_Imprimir_Previsao As Integer
+        Get
+            Return CInt(Valor("Conta_Meses_Imprimir_Previsao", 0))
+        End Get
+        Set(value As Integer)
+            Definir("Conta_Meses_Imprimir_Previsao", value)
+        End Set
+    End Property
+
     Public Property Cheques_Tipo_Intervalo As Unidade_Medida_Intervalo
         Get
             Return CType(CInt(Valor("Cheques_Tipo_Intervalo", CInt(Unidade_Medida_Intervalo.Dias))), Unidade_Medida_Intervalo)

@@ -26,6 +26,9 @@ Public Class Classe_Financeiro_Contas_Retirar_Titulos_Protesto
 
     Public ReadOnly Property Controlador_Financeiro_Contas As New Classe_Financeiro_Contas_v2(Pagar_Receber.Receber, Tela_De_Origem.Contas_A_Receber)
 
+    ''' <summary>The receivables settings the request's report reads (how values are classified, the months of forecast).</summary>
+    Public ReadOnly Property Config_Financeiro As New Classe_Financeiro_Contas_Configuracoes_v2(Pagar_Receber.Receber, Tela_De_Origem.Contas_A_Receber)
+
     Public ReadOnly Property Pesquisa_Filtro As Classe_Financeiro_Contas_Filtros_v2
         Get
             Return Controlador_Financeiro_Contas.Pesquisa_Filtro
@@ -112,11 +115,12 @@ Public Class Classe_Financeiro_Contas_Retirar_Titulos_Protesto
 
     ''' <summary>
     ''' Lists the accounts the search found (as the accounts search view shows them, none chosen) and reads the branch
-    ''' searched with the e-mail server chosen (the first one when none is).
+    ''' searched with the e-mail server chosen (the first one when none is) and the receivables settings.
     ''' </summary>
     Public Sub Transferir_Itens_Lista()
         Dim Ordens = Controlador_Financeiro_Contas.Lista.Cast(Of Financeiro_Contas)().Select(Function(C) C.Ordem).ToList()
         Dim Ordem_Filial = CInt(Val(If(Pesquisa_Filtro.Detalhe_Filial.Valor_Salvar, 0)))
+        Config_Financeiro.Carregar_Configuracoes_Anteriores()
         Using Contexto = Conectar()
             Lista_Contas_Retirar_Protesto = New ObservableCollection(Of View_Financeiro_Contas_Busca)(
                 Contexto.Set(Of View_Financeiro_Contas_Busca)().AsNoTracking().Where(Function(C) Ordens.Contains(C.Ordem)).OrderBy(Function(C) C.Data_Vencimento).ToList())

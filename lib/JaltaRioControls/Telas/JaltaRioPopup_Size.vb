@@ -1,0 +1,4 @@
+''' <summary>The size a message popup is shown in.</summary>
+Public Enum JaltaRioPopup_Size
+    TamanhoMedio
+End Enum
