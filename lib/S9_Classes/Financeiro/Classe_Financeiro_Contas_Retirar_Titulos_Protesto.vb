@@ -76,8 +76,13 @@ Public Class Classe_Financeiro_Contas_Retirar_Titulos_Protesto
         End Get
         Set(value As Integer)
             SetProperty(_Ordem_Configuracao_Email, value)
+            If Filial_Busca IsNot Nothing Then Filial_Busca.Configuracao_Email_Retirar_Titulo = If(Lista_Configuracoes_Email.FirstOrDefault(Function(C) C.Ordem = value), Filial_Busca.Configuracao_Email_Retirar_Titulo)
         End Set
     End Property
+
+    ''' <summary>The finance e-mail layouts and the e-mail servers to choose from (read by Transferir_Itens_Lista).</summary>
+    Public Property Lista_Layouts_Email As New List(Of Configuracoes_Email_Layout)
+    Public Property Lista_Configuracoes_Email As New List(Of Configuracoes_Email)
 
     ''' <summary>Why the last withdrawal was refused.</summary>
     Public Property Retorno_Erro As String
@@ -115,7 +120,8 @@ Public Class Classe_Financeiro_Contas_Retirar_Titulos_Protesto
 
     ''' <summary>
     ''' Lists the accounts the search found (as the accounts search view shows them, none chosen) and reads the branch
-    ''' searched with the e-mail server chosen (the first one when none is) and the receivables settings.
+    ''' searched with the e-mail server chosen (the first one when none is), the layouts and servers to choose from and the
+    ''' receivables settings.
     ''' </summary>
     Public Sub Transferir_Itens_Lista()
         Dim Ordens = Controlador_Financeiro_Contas.Lista.Cast(Of Financeiro_Contas)().Select(Function(C) C.Ordem).ToList()
@@ -124,6 +130,11 @@ Public Class Classe_Financeiro_Contas_Retirar_Titulos_Protesto
         Using Contexto = Conectar()
             Lista_Contas_Retirar_Protesto = New ObservableCollection(Of View_Financeiro_Contas_Busca)(
                 Contexto.Set(Of View_Financeiro_Contas_Busca)().AsNoTracking().Where(Function(C) Ordens.Contains(C.Ordem)).OrderBy(Function(C) C.Data_Vencimento).ToList())
+            Dim Codigo_Layout = Classe_Configuracoes_Email_Layout.Codigo_Tipo(Tipo_Tela_Email.Financeiro)
+            Lista_Layouts_Email = Contexto.Set(Of Configuracoes_Email_Layout)().AsNoTracking().Where(Function(L) L.Codigo_Configuracao = Codigo_Layout).OrderBy(Function(L) L.Nome_Configuracao).ToList()
+            Lista_Configuracoes_Email = Classe_Configuracoes_Email.Configuracoes_Por_Nome(Contexto)
+            Envia_Propriedade_Alterada("Lista_Layouts_Email")
+            Envia_Propriedade_Alterada("Lista_Configuracoes_Email")
             Filial_Busca = Contexto.Set(Of Filiais)().AsNoTracking().FirstOrDefault(Function(F) F.Ordem = Ordem_Filial)
             If Filial_Busca IsNot Nothing Then Filial_Busca.Configuracao_Email_Retirar_Titulo = Classe_Configuracoes_Email.Configuracao_Ou_Primeira(Contexto, Ordem_Configuracao_Email)
         End Using
