@@ -161,6 +161,7 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Movimento, "Emissão de Boletos", "Lancamento_Contas_Receber", Function() New Tela_Emissao_Boletos_Carnes(S9_Classes.Tipo_Tela_Emissao_Boleto_Carne.Tela_Boletos_Contas))
         Entrada(Menu_Principal.Movimento, "Emissão de Carnês", "Lancamento_Contas_Receber", Function() New Tela_Emissao_Boletos_Carnes(S9_Classes.Tipo_Tela_Emissao_Boleto_Carne.Tela_Carne_Parcelas_Receber))
         Entrada(Menu_Principal.Movimento, "Cobrança", "Lancamento_Contas_Receber", Function() New BuscaCobrancaAgrupada)
+        Entrada(Menu_Principal.Movimento, "Retirar Títulos do Protesto", "Lancamento_Contas_Receber", Function() New TelaAcoplavelAuxiliar)
         Entrada(Menu_Principal.Movimento, "Conciliação Bancária", "Contas_Bancarias", Function() New Tela_Financeiro_Conciliacao_Bancaria)
         Entrada(Menu_Principal.Movimento, "Reimpressão de Recibos", "Recibo_Reimpressao", Function() New Tela_Financeiro_Recibo_Reimpressao)
         Entrada(Menu_Principal.Movimento, "Transferir Crédito entre Clientes", "Transferir_Credito_Cliente", Function() New Tela_Transferir_Credito_Cli_For(S9_Ambiente.Enumerador.Financeiro.Tipo_Tela_Lancamento_Credito.Cliente))
