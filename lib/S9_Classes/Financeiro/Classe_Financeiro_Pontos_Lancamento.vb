@@ -57,7 +57,7 @@ Public Class Classe_Financeiro_Pontos_Lancamento
     Public Sub New(Tela_Origem As Tela_De_Origem)
         MyBase.New(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
         Me.Tela_Origem = Tela_Origem
-        Filial_Atual()
+        Nova_Linha()
     End Sub
 
     ''' <summary>The entries are made at the current branch.</summary>
