@@ -61,8 +61,7 @@ Public Class Detalhe_Chave(Of T As Class)
     ''' <summary>The key of the row chosen as a number (0: none).</summary>
     Public ReadOnly Property Ordem As Integer
         Get
-            Dim Valor = _Detalhe.Valor_Salvar
-            Return If(Valor Is Nothing OrElse Not IsNumeric(Valor), 0, CInt(Valor))
+            Return Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(_Detalhe)
         End Get
     End Property
 
