@@ -68,7 +68,7 @@ Public Class Classe_Fiscal_Menu_Fiscal
     End Sub
 
     ''' <summary>The fiscal parameters of this installation (Ambiente.Fiscal.Geral.Ordem_Parametros_Fiscal), or Nothing.</summary>
-    Private Shared Function Parametros_Atuais() As Parametros_Fiscal
+    Friend Shared Function Parametros_Atuais() As Parametros_Fiscal
         Dim Ordem As Integer = Ambiente.Fiscal.Geral.Instancia.Ordem_Parametros_Fiscal
         If Ordem = 0 Then Return Nothing
         Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)

@@ -10,12 +10,8 @@ Public Class Classe_Fiscal_Verificacoes
 
     ''' <summary>The serial number of the fiscal parameters of this computer is set and is the attached printer's.</summary>
     Public Shared Sub Verifica_Serie_Configurada_e_Atual()
-        Dim Ordem As Integer = Ambiente.Fiscal.Geral.Instancia.Ordem_Parametros_Fiscal
-        Dim Serie_Configurada As String
-        Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
-            Serie_Configurada = Contexto.Set(Of Parametros_Fiscal)().Where(Function(P) P.Ordem = Ordem).Select(Function(P) P.Numero_Serie).FirstOrDefault()
-        End Using
-        Verifica_Serie(Serie_Configurada, Impressora_Fiscal.Instancia.Dados_Configuracao().Numero_Serie)
+        Dim Parametros = Classe_Fiscal_Menu_Fiscal.Parametros_Atuais()
+        Verifica_Serie(If(Parametros Is Nothing, Nothing, Parametros.Numero_Serie), Impressora_Fiscal.Instancia.Dados_Configuracao().Numero_Serie)
     End Sub
 
     ''' <summary>The printer's clock shows the computer's date.</summary>
