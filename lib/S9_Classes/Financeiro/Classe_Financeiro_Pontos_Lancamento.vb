@@ -19,9 +19,6 @@ Public Class Classe_Financeiro_Pontos_Lancamento
     Public ReadOnly Property Detalhe_Filial As New Detalhes_Sub_Tabela(Of Filiais, Fidelidade_Pontos)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
     Public ReadOnly Property Detalhe_Cli_For As New Detalhes_Sub_Tabela(Of Cli_For, Fidelidade_Pontos)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
 
-    ''' <summary>The screen the entries are made from.</summary>
-    Public ReadOnly Property Tela_Origem As Tela_De_Origem
-
     Private _Descricao As String = ""
     Public Property Descricao As String
         Get
@@ -56,7 +53,6 @@ Public Class Classe_Financeiro_Pontos_Lancamento
 
     Public Sub New(Tela_Origem As Tela_De_Origem)
         MyBase.New(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
-        Me.Tela_Origem = Tela_Origem
         Nova_Linha()
     End Sub
 
