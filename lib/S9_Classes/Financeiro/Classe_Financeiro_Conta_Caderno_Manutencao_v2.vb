@@ -55,7 +55,7 @@ Public Class Classe_Financeiro_Conta_Caderno_Manutencao_v2
     ''' <summary>The settings of the tab account maintenance (its screen of settings), read on first use.</summary>
     Public ReadOnly Property Configuracoes As Classe_Financeiro_Contas_Configuracoes_v2
         Get
-            If _Configuracoes Is Nothing Then _Configuracoes = Ler_Configuracoes(Tipo_RecPag, Tela_De_Origem.Conta_Caderno)
+            If _Configuracoes Is Nothing Then _Configuracoes = Classe_Financeiro_Contas_Manutencao_v2.Ler_Configuracoes(Tipo_RecPag, Tela_De_Origem.Conta_Caderno)
             Return _Configuracoes
         End Get
     End Property
@@ -63,16 +63,10 @@ Public Class Classe_Financeiro_Conta_Caderno_Manutencao_v2
     ''' <summary>The settings of the accounts maintenance (the receipt's balance and information), read on first use.</summary>
     Public ReadOnly Property Configuracoes_Manutencao As Classe_Financeiro_Contas_Configuracoes_v2
         Get
-            If _Configuracoes_Manutencao Is Nothing Then _Configuracoes_Manutencao = Ler_Configuracoes(Tipo_RecPag, Tela_Origem)
+            If _Configuracoes_Manutencao Is Nothing Then _Configuracoes_Manutencao = Classe_Financeiro_Contas_Manutencao_v2.Ler_Configuracoes(Tipo_RecPag, Tela_Origem)
             Return _Configuracoes_Manutencao
         End Get
     End Property
-
-    Private Shared Function Ler_Configuracoes(Tipo_RecPag As Pagar_Receber, Tela_Origem As Tela_De_Origem) As Classe_Financeiro_Contas_Configuracoes_v2
-        Dim Lidas As New Classe_Financeiro_Contas_Configuracoes_v2(Tipo_RecPag, Tela_Origem)
-        If Not String.IsNullOrWhiteSpace(Ambiente.Banco_Dados.Conexao_Shop9) Then Lidas.Carregar_Configuracoes_Anteriores()
-        Return Lidas
-    End Function
 #End Region
 
 #Region "Busca"

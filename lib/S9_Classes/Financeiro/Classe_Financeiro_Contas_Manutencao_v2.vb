@@ -24,7 +24,7 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
     End Property
 
     ''' <summary>The settings of a screen (stored ones read when there is a database).</summary>
-    Protected Shared Function Ler_Configuracoes(Tipo_RecPag As Pagar_Receber, Tela_Origem As Tela_De_Origem) As Classe_Financeiro_Contas_Configuracoes_v2
+    Protected Friend Shared Function Ler_Configuracoes(Tipo_RecPag As Pagar_Receber, Tela_Origem As Tela_De_Origem) As Classe_Financeiro_Contas_Configuracoes_v2
         Dim Configuracoes As New Classe_Financeiro_Contas_Configuracoes_v2(Tipo_RecPag, Tela_Origem)
         If Not String.IsNullOrWhiteSpace(S9_Ambiente.Ambiente.Banco_Dados.Conexao_Shop9) Then Configuracoes.Carregar_Configuracoes_Anteriores()
         Return Configuracoes
