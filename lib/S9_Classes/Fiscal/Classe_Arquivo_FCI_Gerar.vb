@@ -120,17 +120,17 @@ Public Class Classe_Arquivo_FCI_Gerar
     Public Function Gerar_Arquivo_FCI() As String
         If String.IsNullOrWhiteSpace(Destino_Arquivo) Then Throw New Campo_Obrigatorio_Branco("Destino_Arquivo", "Informe a pasta de destino do arquivo.")
         Dim Filial = CType(Ambiente.Filial_Atual.Instancia, Filiais)
-        Dim CNPJ = Somente_Digitos(Filial.CNPJ)
+        Dim CNPJ = JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(Filial.CNPJ)
         Dim Blocos As New List(Of List(Of String))
         Blocos.Add(New List(Of String) From {
             Registro("0000", CNPJ, Filial.Nome, "1.0"),
-            Registro("0010", CNPJ, Filial.Nome, Somente_Digitos(Filial.IE), Filial.Endereco & If(String.IsNullOrEmpty(Filial.Numero), "", ", " & Filial.Numero),
-                     Somente_Digitos(Filial.CEP), Filial.Cidade, Filial.UF)})
+            Registro("0010", CNPJ, Filial.Nome, JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(Filial.IE), Filial.Endereco & If(String.IsNullOrEmpty(Filial.Numero), "", ", " & Filial.Numero),
+                     JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(Filial.CEP), Filial.Cidade, Filial.UF)})
         Blocos(0).Add(Registro("0990", CStr(Blocos(0).Count + 1)))
         Blocos.Add(New List(Of String) From {"5001"})
         For Each Linha In Controlador_Gerar_FCI.Lista_Filtrada
             Dim Conteudo = If(Linha.Preco_Venda = 0, 0D, Math.Round(Linha.FCI_Valor / Linha.Preco_Venda * 100D, 2))
-            Blocos(1).Add(Registro("5020", Linha.Nome, Somente_Digitos(Linha.Codigo_NCM), Linha.Codigo, "", Linha.Unidade,
+            Blocos(1).Add(Registro("5020", Linha.Nome, JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(Linha.Codigo_NCM), Linha.Codigo, "", Linha.Unidade,
                                    Linha.Preco_Venda.ToString("0.00", Cultura), Linha.FCI_Valor.ToString("0.00", Cultura), Conteudo.ToString("0.00", Cultura)))
         Next
         Blocos(1).Add(Registro("5990", CStr(Blocos(1).Count + 1)))
@@ -150,10 +150,6 @@ Public Class Classe_Arquivo_FCI_Gerar
 
     Private Shared Function Registro(ParamArray Campos As String()) As String
         Return String.Join("|", Campos.Select(Function(C) If(C, "").Replace("|", " ").Trim()))
-    End Function
-
-    Private Shared Function Somente_Digitos(Texto As String) As String
-        Return New String(If(Texto, "").Where(Function(C) Char.IsDigit(C)).ToArray())
     End Function
 
 End Class
