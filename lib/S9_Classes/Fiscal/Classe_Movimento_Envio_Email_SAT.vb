@@ -39,11 +39,7 @@ Public Class Classe_Movimento_Envio_Email_SAT
         Get
             If _Lista_Contatos_Cli_For Is Nothing Then
                 Dim Movimento = _Controlador_SAT.Controlador_Movimento
-                Dim Ordem_Cli_For As Integer = If(Movimento Is Nothing OrElse Movimento.Linha Is Nothing, 0, Movimento.Linha.Ordem_Cli_For)
-                Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
-                    _Lista_Contatos_Cli_For = New ObservableCollection(Of Cli_For_Contatos)(
-                        Contexto.Set(Of Cli_For_Contatos)().AsNoTracking().Where(Function(C) C.Ordem_Cli_For = Ordem_Cli_For).OrderBy(Function(C) C.Ordem).ToList())
-                End Using
+                _Lista_Contatos_Cli_For = Contatos_Cli_For(If(Movimento Is Nothing OrElse Movimento.Linha Is Nothing, 0, Movimento.Linha.Ordem_Cli_For))
             End If
             Return _Lista_Contatos_Cli_For
         End Get

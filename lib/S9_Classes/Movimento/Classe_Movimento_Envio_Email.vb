@@ -106,11 +106,7 @@ Public Class Classe_Movimento_Envio_Email
     Public ReadOnly Property Lista_Contatos_Cli_For As ObservableCollection(Of Cli_For_Contatos)
         Get
             If _Lista_Contatos_Cli_For Is Nothing Then
-                Dim Ordem_Cli_For As Integer = If(_Controlador_Movimento Is Nothing OrElse _Controlador_Movimento.Linha Is Nothing, 0, _Controlador_Movimento.Linha.Ordem_Cli_For)
-                Using Contexto = Conectar()
-                    _Lista_Contatos_Cli_For = New ObservableCollection(Of Cli_For_Contatos)(
-                        Contexto.Set(Of Cli_For_Contatos)().AsNoTracking().Where(Function(C) C.Ordem_Cli_For = Ordem_Cli_For).OrderBy(Function(C) C.Ordem).ToList())
-                End Using
+                _Lista_Contatos_Cli_For = Contatos_Cli_For(If(_Controlador_Movimento Is Nothing OrElse _Controlador_Movimento.Linha Is Nothing, 0, _Controlador_Movimento.Linha.Ordem_Cli_For))
             End If
             Return _Lista_Contatos_Cli_For
         End Get
