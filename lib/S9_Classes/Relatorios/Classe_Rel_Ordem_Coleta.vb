@@ -17,13 +17,9 @@ Public Class Classe_Rel_Ordem_Coleta
     ''' <summary>The kind of list chosen, as the log names the report printed.</summary>
     Public Property Tipo_Selecionado As String = ""
 
-    Private Shared Function Ordem(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return If(Detalhe.Valor_Salvar Is Nothing OrElse Not IsNumeric(Detalhe.Valor_Salvar), 0, CInt(Detalhe.Valor_Salvar))
-    End Function
-
     ''' <summary>The carrier is required; the sales of its deliveries are read and the report opens.</summary>
     Public Async Function Imprimir() As Task
-        Dim Transportadora = Ordem(Detalhe_Transportadora), Frete_Escolhido = Ordem(Detalhe_Frete)
+        Dim Transportadora = Chave_Filtro(Detalhe_Transportadora), Frete_Escolhido = Chave_Filtro(Detalhe_Frete)
         If Transportadora = 0 Then Throw New Campo_Obrigatorio_Branco("Transportadora", "O campo 'Transportadora' deve ser preenchido.")
         Dim Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Saida))
         Dim Linhas = Await Task.Run(
