@@ -470,12 +470,7 @@ Public Class JaltaRioTela_Acoplavel
     ''' <summary>Shows the error that stopped an action of the screen, over the window that shows it.</summary>
     Public Sub MostrarErro(Erro As Exception)
         If Erro Is Nothing Then Return
-        Dim Janela = Janela_Responsavel
-        If Janela Is Nothing Then
-            MessageBox.Show(Erro.Message, "Atenção", MessageBoxButton.OK, MessageBoxImage.Error)
-        Else
-            MessageBox.Show(Janela, Erro.Message, "Atenção", MessageBoxButton.OK, MessageBoxImage.Error)
-        End If
+        Mostrar_Aviso(Erro.Message, "Atenção", MessageBoxImage.Error, Nothing)
     End Sub
 
 #End Region

@@ -4,12 +4,7 @@ Partial Public Class JaltaRioTela_Acoplavel
 
     ''' <summary>Shows a message the user must acknowledge, over the window that shows the screen.</summary>
     Public Sub Mostrar_Dialog(Mensagem As String)
-        Dim Janela = Janela_Responsavel
-        If Janela Is Nothing Then
-            MessageBox.Show(Mensagem, "Atenção", MessageBoxButton.OK, MessageBoxImage.Warning)
-        Else
-            MessageBox.Show(Janela, Mensagem, "Atenção", MessageBoxButton.OK, MessageBoxImage.Warning)
-        End If
+        Mostrar_Aviso(Mensagem, "Atenção", MessageBoxImage.Warning, Nothing)
     End Sub
 
     ''' <summary>
