@@ -1,0 +1,60 @@
+Imports S9_Ambiente
+Imports S9_Classe_Dados
+Imports S9_Excecao.Excecoes.Validacao
+
+Namespace Relatorios_Fidelidade.ViewModel
+
+    ''' <summary>
+    ''' The loyalty points balance report (Tela_Rel_Saldo_Pontos): each customer's points balance (the sum of his
+    ''' points entries) at the branch chosen (none: every branch), active customers only unless Mostrar_Clientes_Inativos,
+    ''' by name or by balance (Ordem). Imprimir searches them; the screen prints on Pesquisar_Concluido. Loyalty is of
+    ''' the Corporate edition.
+    ''' </summary>
+    Public Class Relatorio_Saldo_PontosViewModel
+        Inherits RelatorioViewModel(Of Classe_Relatorio_Fidelidade_Saldo)
+
+        Public Const Por_Nome As String = "Nome"
+        Public Const Por_Saldo As String = "Saldo"
+
+        Public ReadOnly Property Detalhe_Filial As New Detalhe_Chave(Of Filiais)
+
+        Public Property Mostrar_Clientes_Inativos As Boolean
+
+        Public ReadOnly Property Lista_Ordem As String() = {Por_Nome, Por_Saldo}
+        Public Property Ordem As String = Por_Nome
+
+        ''' <summary>
+        ''' How many points make one real, for the credit the report shows. No setting of the loyalty program holds it
+        ''' (Classe_Configuracoes_Fidelidade keeps only the validity), so it stays 0 and the credit shown is 0.
+        ''' </summary>
+        Public Property Pontos_Para_Um_Real As Decimal
+
+        ''' <summary>Searches the balances (Pesquisar); the screen prints them when the search ends.</summary>
+        Public ReadOnly Property Imprimir As New Comando(Sub() Pesquisar())
+
+        Protected Overrides Sub Validar()
+            If Not Ambiente.Seguranca.Habilita_Corporate Then Throw New Campo_Corporate("Fidelidade", Ambiente.Sistema.Mensagem_Padrao_Para_Corporate)
+        End Sub
+
+        Protected Overrides Function Buscar() As IEnumerable(Of Classe_Relatorio_Fidelidade_Saldo)
+            Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+                Return Montar_Linhas(Contexto.Set(Of Fidelidade_Pontos)().AsNoTracking(), Contexto.Set(Of Cli_For)().AsNoTracking())
+            End Using
+        End Function
+
+        ''' <summary>The balance of each customer with points entries at the branch chosen, in the order chosen.</summary>
+        Public Function Montar_Linhas(Pontos As IQueryable(Of Fidelidade_Pontos), Clientes As IQueryable(Of Cli_For)) As List(Of Classe_Relatorio_Fidelidade_Saldo)
+            Dim Filial = Detalhe_Filial.Ordem
+            Dim Inativos = Mostrar_Clientes_Inativos
+            Dim Lidos = (From L In Pontos
+                         Join C In Clientes On L.Ordem_Cli_For Equals C.Ordem
+                         Where (Filial = 0 OrElse L.Ordem_Filial = Filial) AndAlso (Inativos OrElse C.Status <> 0)
+                         Group L By C.Ordem, C.Codigo, C.Nome Into Saldo = Sum(L.Pontos)
+                         Select New Classe_Relatorio_Fidelidade_Saldo With {.Codigo = Codigo, .Nome = Nome, .Quantidade_Disponivel = Saldo}).ToList()
+            If Ordem = Por_Saldo Then Return Lidos.OrderByDescending(Function(L) L.Quantidade_Disponivel).ThenBy(Function(L) L.Nome).ToList()
+            Return Lidos.OrderBy(Function(L) L.Nome).ThenBy(Function(L) L.Codigo).ToList()
+        End Function
+
+    End Class
+
+End Namespace
