@@ -304,6 +304,7 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Relatorios, "Produtos a Comprar", "Relatorio_Produtos_Comprar", Function() New Tela_Rel_Produtos_Comprar)
         Entrada(SubMenu_Relatorios, "Produtos a Comprar por Demanda", "Relatorio_Produtos_Comprar_Demanda", Function() New Tela_Rel_Produtos_Comprar_Demanda)
         Entrada(SubMenu_Relatorios, "Pontos de Fidelidade por Cliente", "Relatorio_Pontos_Cliente", Function() New S9_Telas.View.Tela_Rel_Pontos_Cliente.Tela_Rel_Pontos_Cliente)
+        Entrada(SubMenu_Relatorios, "Saldo de Pontos de Fidelidade", "Relatorio_Saldo_Pontos", Function() New S9_Telas.View.Tela_Rel_Saldo_Pontos.Tela_Rel_Saldo_Pontos)
         Entrada(SubMenu_Relatorios, "Produtos sem Movimentação", "Relatorio_Produtos_Sem_Movimentacao", Function() New Tela_Rel_Produtos_Sem_Movimentacao)
         Entrada(SubMenu_Relatorios, "Catálogo de Produtos", "Relatorio_Catalogo", Function() New Tela_Rel_Prod_Serv_Catalogo)
         Entrada(SubMenu_Relatorios, "Acompanhamento de Estoque de Terceiros", "Relatorio_Acompanhamento_Estoque", Function() New Tela_Rel_Acompanhamento_Estoque)
