@@ -1108,7 +1108,7 @@ Public Class Tela_Movimento_Entrada
         If Not Ambiente.Fiscal.Geral.Executando_Fiscal Then
             Controle_Filtro = New UC_Movimento_Busca_Filtro_Basico_Entrada
         Else
-            Controle_Filtro = New UC_Movimento_Busca_Filtro_Basico_Entrada
+            Controle_Filtro = New UC_Movimento_Busca_Filtro_Basico_Entrada_Fiscal
         End If
 
         If Me.Controlador_Movimento.Controlador_Filtros IsNot Nothing Then
