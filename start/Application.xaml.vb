@@ -40,7 +40,7 @@ Class Application
         Ambiente.Banco_Dados.Caminho_ArqID = If(Configuracoes("Caminho_ArqID"), "")
         Ambiente.Banco_Dados.Base_OffLine = False
         Ambiente.Sistema.StartUpPath = AppDomain.CurrentDomain.BaseDirectory
-        Ambiente.Fiscal.Geral.Executando_Fiscal = False
+        Boolean.TryParse(Configuracoes("Fiscal"), Ambiente.Fiscal.Geral.Executando_Fiscal)
         If String.IsNullOrWhiteSpace(Ambiente.Banco_Dados.Conexao_Shop9) Then
             Throw New ConfigurationErrorsException("Informe a conexão com o banco de dados (Conexao) no arquivo de configurações.")
         End If
@@ -67,6 +67,16 @@ Class Application
             Ambiente.Caixa_Atual.Ordem = Caixa.Ordem
             Ambiente.Caixa_Atual.Codigo = Caixa.Codigo
             Ambiente.Caixa_Atual.Nome = Caixa.Nome
+
+            ' The fiscal edition works with the branch's latest fiscal parameters, as their screen leaves them when saved.
+            If Ambiente.Fiscal.Geral.Executando_Fiscal Then
+                Dim Parametros = Contexto.Set(Of Parametros_Fiscal)().Where(Function(P) P.Ordem_Filial = Ordem_Filial).OrderByDescending(Function(P) P.Ordem).FirstOrDefault()
+                If Parametros IsNot Nothing Then
+                    Ambiente.Fiscal.Geral.Instancia.Ordem_Parametros_Fiscal = Parametros.Ordem
+                    Ambiente.Fiscal.Geral.Instancia.Somente_Cadastro = Parametros.Somente_Cadastro
+                    Ambiente.Fiscal.Geral.Instancia.Estado = Parametros.Estado
+                End If
+            End If
         End Using
     End Sub
 
