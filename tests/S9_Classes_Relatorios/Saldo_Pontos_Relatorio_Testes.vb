@@ -16,14 +16,14 @@ Public Class Saldo_Pontos_Relatorio_Testes
                       New Fidelidade_Pontos With {.Ordem_Filial = 1, .Ordem_Cli_For = 3, .Pontos = 900D}}.AsQueryable()
         Dim VM As New Relatorio_Saldo_PontosViewModel
 
-        Dim Todas = VM.Montar_Linhas(Pontos, Clientes)
+        Dim Todas = VM.Montar_Linhas(Pontos, Clientes, 0D, Date.Today)
         Assert.Equal({"ANA", "BIA"}, Todas.Select(Function(L) L.Nome))
         Assert.Equal({200D, 1380D}, Todas.Select(Function(L) L.Quantidade_Disponivel))
 
         VM.Detalhe_Filial.Chave_Primaria = 1
         VM.Mostrar_Clientes_Inativos = True
         VM.Ordem = Relatorio_Saldo_PontosViewModel.Por_Saldo
-        Dim Linhas = VM.Montar_Linhas(Pontos, Clientes)
+        Dim Linhas = VM.Montar_Linhas(Pontos, Clientes, 0D, Date.Today)
         Assert.Equal({"CAIO", "BIA", "ANA"}, Linhas.Select(Function(L) L.Nome))
         Assert.Equal({900D, 380D, 200D}, Linhas.Select(Function(L) L.Quantidade_Disponivel))
     End Sub

@@ -37,20 +37,27 @@ Namespace Relatorios_Fidelidade.ViewModel
         End Sub
 
         Protected Overrides Function Buscar() As IEnumerable(Of Classe_Relatorio_Fidelidade_Saldo)
+            Dim Configuracoes As New Classe_Configuracoes_Fidelidade
+            Configuracoes.Pesquisar(NameOf(Configuracoes.Validade_Pontos))
             Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
-                Return Montar_Linhas(Contexto.Set(Of Fidelidade_Pontos)().AsNoTracking(), Contexto.Set(Of Cli_For)().AsNoTracking())
+                Return Montar_Linhas(Contexto.Set(Of Fidelidade_Pontos)().AsNoTracking(), Contexto.Set(Of Cli_For)().AsNoTracking(), Configuracoes.Validade_Pontos, Date.Today)
             End Using
         End Function
 
-        ''' <summary>The balance of each customer with points entries at the branch chosen, in the order chosen.</summary>
-        Public Function Montar_Linhas(Pontos As IQueryable(Of Fidelidade_Pontos), Clientes As IQueryable(Of Cli_For)) As List(Of Classe_Relatorio_Fidelidade_Saldo)
+        ''' <summary>
+        ''' The balance of each customer with points entries at the branch chosen, in the order chosen, on the day Data: the
+        ''' points entry's rule (Classe_Financeiro_Pontos_Lancamento.Saldo), with the points' validity of the loyalty settings.
+        ''' </summary>
+        Public Function Montar_Linhas(Pontos As IQueryable(Of Fidelidade_Pontos), Clientes As IQueryable(Of Cli_For), Validade_Dias As Decimal, Data As Date) As List(Of Classe_Relatorio_Fidelidade_Saldo)
             Dim Filial = Detalhe_Filial.Ordem
             Dim Inativos = Mostrar_Clientes_Inativos
             Dim Lidos = (From L In Pontos
                          Join C In Clientes On L.Ordem_Cli_For Equals C.Ordem
                          Where (Filial = 0 OrElse L.Ordem_Filial = Filial) AndAlso (Inativos OrElse C.Status <> 0)
-                         Group L By C.Ordem, C.Codigo, C.Nome Into Saldo = Sum(L.Pontos)
-                         Select New Classe_Relatorio_Fidelidade_Saldo With {.Codigo = Codigo, .Nome = Nome, .Quantidade_Disponivel = Saldo}).ToList()
+                         Select L, C.Ordem, C.Codigo, C.Nome).ToList().
+                         GroupBy(Function(X) New With {Key X.Ordem, Key X.Codigo, Key X.Nome}).
+                         Select(Function(G) New Classe_Relatorio_Fidelidade_Saldo With {.Codigo = G.Key.Codigo, .Nome = G.Key.Nome,
+                                    .Quantidade_Disponivel = Classe_Financeiro_Pontos_Lancamento.Saldo(G.Select(Function(X) X.L), Validade_Dias, Data)}).ToList()
             If Ordem = Por_Saldo Then Return Lidos.OrderByDescending(Function(L) L.Quantidade_Disponivel).ThenBy(Function(L) L.Nome).ToList()
             Return Lidos.OrderBy(Function(L) L.Nome).ThenBy(Function(L) L.Codigo).ToList()
         End Function
