@@ -99,4 +99,23 @@ Public Class Recebimento_Pagamento_Testes
         Assert.Equal(33D, Vence_Depois.Valor_Restante)
     End Sub
 
+    <Fact>
+    Public Sub Pagamento_Da_Baixa_Com_Cheques_De_Clientes_E_Deposito_Nao_Identificado_Nao_Os_Oferece_De_Novo()
+        Dim Aberto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
+        Dim Pagamento As New Classe_Formas_Recebimento_Pagamento_v2(Pagar_Receber.Pagar, Tela_De_Origem.Contas_A_Pagar)
+        Dim Repassado As New Financeiro_Contas With {.Ordem = 7, .Valor_Total = 80D, .Situacao = Aberto}
+        Dim Outro As New Financeiro_Contas With {.Ordem = 8, .Valor_Total = 50D, .Situacao = Aberto}
+        Dim Deposito As New Financeiro_Contas_Bancarias_Lancamentos With {.Ordem = 3, .Valor = 20D}
+        Pagamento.Adiciona_Lista_Cheque_Cliente({Repassado})
+        Pagamento.Adiciona_Lista_Lancamento({New View_Financeiro_Contas_Bancarias_Lancamentos With {.Ordem = 3, .Valor = 20D}})
+
+        Classe_Financeiro_Contas_Manutencao_v2.Repassar_Cheques_E_Lancamentos(Pagamento, {Repassado, Outro}.AsQueryable(), {Deposito}.AsQueryable(), 12, 5, #5/4/2026#)
+
+        Assert.Equal(Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Efetivada), Repassado.Situacao)
+        Assert.Equal(80D, Repassado.Valor_Pago)
+        Assert.Equal(12, Repassado.Ordem_Formas_Recebimento_Pagamento)
+        Assert.Equal(Aberto, Outro.Situacao)
+        Assert.Equal(5, Deposito.Ordem_Cli_For)
+    End Sub
+
 End Class

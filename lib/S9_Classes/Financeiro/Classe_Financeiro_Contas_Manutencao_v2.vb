@@ -136,6 +136,7 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
             For Each Conta In Restantes
                 Conta.Ordem_Formas_Recebimento_Pagamento_Origem = Registro.Ordem
             Next
+            Repassar_Cheques_E_Lancamentos(Formas, Contas, Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)(), Registro.Ordem, Primeira.Ordem_Cli_For, Data)
 
             Dim Formas_Contas = Formas.Controlador_Cheques.Lista_Formas_Contas.Concat(Formas.Controlador_Cartoes.Lista_Formas_Contas).
                                 Concat(Formas.Controlador_Parcelamento.Lista_Formas_Contas).ToList()
@@ -164,6 +165,28 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
         End Using
         Return True
     End Function
+
+    ''' <summary>
+    ''' What a settlement takes in besides its forms: the customers' cheques passed on (Lista_Cheques_Cliente) leave as
+    ''' paid by the settlement Ordem_Registro on Data, and the unidentified bank entries it took
+    ''' (Lista_Lancamentos_Nao_Identificados) become the customer's Ordem_Cli_For, so neither is offered again.
+    ''' </summary>
+    Public Shared Sub Repassar_Cheques_E_Lancamentos(Formas As Classe_Formas_Recebimento_Pagamento_v2, Contas As IQueryable(Of Financeiro_Contas),
+                                                     Lancamentos As IQueryable(Of Financeiro_Contas_Bancarias_Lancamentos), Ordem_Registro As Integer,
+                                                     Ordem_Cli_For As Integer, Data As Date)
+        Dim Cheques = Formas.Lista_Cheques_Cliente.Select(Function(C) C.Ordem).ToList()
+        For Each Cheque In Contas.Where(Function(C) Cheques.Contains(C.Ordem)).ToList()
+            Cheque.Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Efetivada)
+            Cheque.Valor_Total_Cobrado = Cheque.Valor_Total
+            Cheque.Valor_Pago = Cheque.Valor_Total
+            Cheque.Data_Pagamento = Data
+            Cheque.Ordem_Formas_Recebimento_Pagamento = Ordem_Registro
+        Next
+        Dim Entradas = Formas.Lista_Lancamentos_Nao_Identificados.Select(Function(L) L.Ordem).ToList()
+        For Each Lancamento In Lancamentos.Where(Function(L) Entradas.Contains(L.Ordem)).ToList()
+            Lancamento.Ordem_Cli_For = Ordem_Cli_For
+        Next
+    End Sub
 
     ''' <summary>
     ''' Throws when the boleto and booklet slips already made in the branch (receivable accounts of kind Boleto or Carnê
