@@ -147,6 +147,13 @@ Public Class Filiais
         End Set
     End Property
 
+    ''' <summary>The branch opts for the Simples Nacional (CRT 1).</summary>
+    Public ReadOnly Property Optante_Simples As Boolean
+        Get
+            Return CRT = 1
+        End Get
+    End Property
+
     Private _Financeiro_Carencia As Integer
     Public Property Financeiro_Carencia As Integer
         Get
