@@ -284,6 +284,7 @@ Public Class Classe_Remarcacao_Preco
                                 Dim Lista_Produtos As New Classe_Remarcacao_Preco_Lista_Produtos(Me)
                                 If Lista_Produtos.Lista_Regras.Count = 0 Then Return "A remarcação não tem regras."
                                 Dim Total As Integer = 0
+                                Lista_Produtos.Remarcar_Precos(False)
                                 Do
                                     Total += Lista_Produtos.Gravar_Lista_Produtos()
                                     Lista_Produtos.Remarcar_Precos(True)
