@@ -119,6 +119,13 @@ Public Class Segurancas
         End Set
     End Property
 
+    ''' <summary>The screen group of a group entry (its Grupo and Codigo), Nothing for an option; the employee screen reads it.</summary>
+    Public ReadOnly Property Grupo_Sistema As Segurancas
+        Get
+            Return If(Opcao, Nothing, Me)
+        End Get
+    End Property
+
     Public Sub Seta_Funcionario(Funcionario As Integer)
         Me.Funcionario = Funcionario
     End Sub
