@@ -441,7 +441,7 @@ Public Class Classe_Movimento_NFe
                 .Ordem_Cli_For = Ordem_Cli_For
                 .Nome_Cli_For = If(Destinatario Is Nothing, "", Destinatario.Nome)
                 .XML_NFe = Montar_XML_NFe(Nota, CStr(Filial.UF), CStr(Filial.CNPJ), CStr(Filial.Nome), CStr(Filial.IE), Destinatario, Itens, Natureza, CFOP,
-                                          CType(CInt(Filial.NFe_Tipo_Emissao), NFe_Tipo_Emissao), New Random().Next(1, 99999999), CBool(Filial.NFe_Producao)).ToString(SaveOptions.DisableFormatting)
+                                          Classe_NFe_Contingencia.Tipo_Emissao_Atual(Identificacao), New Random().Next(1, 99999999), CBool(Filial.NFe_Producao)).ToString(SaveOptions.DisableFormatting)
                 .Situacao = ""
                 .Mensagem_Retorno = ""
             End With
