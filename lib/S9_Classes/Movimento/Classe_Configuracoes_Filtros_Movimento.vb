@@ -102,9 +102,12 @@ Public Class Classe_Configuracoes_Filtros_Movimento
 
     ''' <summary>
     ''' The movements of the search that meet the filters: Texto matches the number, the person's code
-    ''' or name.
+    ''' or name. The product filter reads the movements' items (Itens), the fiscal document filters their
+    ''' documents (Documentos).
     ''' </summary>
-    Public Function Filtrar(Consulta As IQueryable(Of View_Movimento_Pesquisa), Texto As String) As IQueryable(Of View_Movimento_Pesquisa)
+    Public Function Filtrar(Consulta As IQueryable(Of View_Movimento_Pesquisa), Texto As String,
+                            Optional Itens As IQueryable(Of View_Movimento_Prod_Serv) = Nothing,
+                            Optional Documentos As IQueryable(Of Movimento_Documentos_Fiscais) = Nothing) As IQueryable(Of View_Movimento_Pesquisa)
         If Not String.IsNullOrWhiteSpace(Texto) Then
             Dim T = Texto.Trim
             Consulta = Consulta.Where(Function(M) M.Numero = T OrElse M.Codigo = T OrElse M.Nome.Contains(T))
@@ -134,6 +137,19 @@ Public Class Classe_Configuracoes_Filtros_Movimento
         If Desconsiderar_Saidas_Desefetivadas Then Consulta = Consulta.Where(Function(M) Not M.Desefetivado)
         Dim Desconsiderar = Ordem_Movimento_Desconsiderar
         If Desconsiderar <> 0 Then Consulta = Consulta.Where(Function(M) M.Ordem_Movimento <> Desconsiderar)
+        Dim Produto = Ordem_Prod_Serv, Cor = Ordem_Cor, Tamanho = Ordem_Tamanho
+        If Produto <> 0 AndAlso Itens IsNot Nothing Then
+            Consulta = Consulta.Where(Function(M) Itens.Any(Function(I) I.Ordem_Movimento = M.Ordem_Movimento AndAlso Not I.Linha_Excluida AndAlso If(I.Ordem_Prod_Serv, 0) = Produto AndAlso
+                                                                (Cor = 0 OrElse I.Ordem_Cor = Cor) AndAlso (Tamanho = 0 OrElse I.Ordem_Tamanho = Tamanho)))
+        End If
+        If Documentos IsNot Nothing AndAlso (Somente_NFe_NFCe_Cupom_Fiscal OrElse Somente_Nota_Ao_Consumidor) Then
+            Dim Modelos = If(Somente_Nota_Ao_Consumidor, {Classe_Movimento_Documentos_Fiscais.Modelo_Nota_Consumidor}, {"55", "65", Classe_Movimento_Documentos_Fiscais.Modelo_Cupom_Fiscal}).ToList()
+            Consulta = Consulta.Where(Function(M) Documentos.Any(Function(D) D.Ordem_Movimento = M.Ordem_Movimento AndAlso Modelos.Contains(D.Modelo)))
+        End If
+        If Tipo_Operacao_Pedido_Compra Then
+            Dim Pedido_Compra = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Entrada.Pedido_Compra))
+            Consulta = Consulta.Where(Function(M) M.Tipo = Pedido_Compra)
+        End If
         Dim Excluidos As New List(Of String)
         Dim Incluidos As New List(Of String)
         For Each Tipo In Tipos_Operacao_Saida

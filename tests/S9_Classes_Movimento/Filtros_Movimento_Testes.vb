@@ -1,0 +1,46 @@
+Imports System.Reflection
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports Xunit
+
+Public Class Filtros_Movimento_Testes
+
+    ' The filters are built without reading the database: an empty settings list and blank code fields.
+    Private Shared Function Filtro() As Classe_Configuracoes_Filtros_Movimento
+        Dim Novo = DirectCast(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Classe_Configuracoes_Filtros_Movimento)), Classe_Configuracoes_Filtros_Movimento)
+        Novo.Inicia_Lista_Nao_Editavel(Of Configuracoes_Filtros)()
+        For Each Campo In GetType(Classe_Configuracoes_Filtros_Movimento).GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).Where(Function(F) F.Name.StartsWith("_Detalhe_"))
+            Campo.SetValue(Novo, Activator.CreateInstance(Campo.FieldType, "", "Codigo", "Nome", "Ordem", 0D, Nothing, "", Nothing))
+        Next
+        Return Novo
+    End Function
+
+    <Fact>
+    Public Sub Busca_Aplica_Produto_Documento_Fiscal_E_Pedido_De_Compra_Escolhidos()
+        Dim Movimentos = {1, 2, 3}.Select(Function(O) New View_Movimento_Pesquisa With {.Ordem_Movimento = O, .Tipo = If(O = 2, "1", "11")}).ToList().AsQueryable()
+        Dim Itens = {New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 7, .Ordem_Cor = 2},
+                     New View_Movimento_Prod_Serv With {.Ordem_Movimento = 2, .Ordem_Prod_Serv = 7, .Ordem_Cor = 3},
+                     New View_Movimento_Prod_Serv With {.Ordem_Movimento = 3, .Ordem_Prod_Serv = 7, .Linha_Excluida = True}}.AsQueryable()
+        Dim Documentos = {New Movimento_Documentos_Fiscais With {.Ordem_Movimento = 2, .Modelo = "55"},
+                          New Movimento_Documentos_Fiscais With {.Ordem_Movimento = 3, .Modelo = "02"}}.AsQueryable()
+        Dim Ordens = Function(F As Classe_Configuracoes_Filtros_Movimento) F.Filtrar(Movimentos, "", Itens, Documentos).Select(Function(M) M.Ordem_Movimento).ToArray()
+
+        Dim Produto = Filtro()
+        Produto.Ordem_Prod_Serv = 7
+        Assert.Equal({1, 2}, Ordens(Produto))
+        Produto.Ordem_Cor = 3
+        Assert.Equal({2}, Ordens(Produto))
+
+        Dim Fiscal = Filtro()
+        Fiscal.Somente_NFe_NFCe_Cupom_Fiscal = True
+        Assert.Equal({2}, Ordens(Fiscal))
+        Dim Consumidor = Filtro()
+        Consumidor.Somente_Nota_Ao_Consumidor = True
+        Assert.Equal({3}, Ordens(Consumidor))
+
+        Dim Pedidos = Filtro()
+        Pedidos.Tipo_Operacao_Pedido_Compra = True
+        Assert.Equal({2}, Ordens(Pedidos))
+    End Sub
+
+End Class
