@@ -483,8 +483,8 @@ Public Class Classe_Movimento_Encomendas
             .Codigo_Cliente = If(Pessoas.ContainsKey(E.Ordem_Cli_For), CStr(Pessoas(E.Ordem_Cli_For).Codigo), ""), .Nome_Cliente = If(Pessoas.ContainsKey(E.Ordem_Cli_For), Pessoas(E.Ordem_Cli_For).Nome, ""),
             .Codigo_Fornecedor = If(Pessoas.ContainsKey(E.Ordem_Fornecedor), CStr(Pessoas(E.Ordem_Fornecedor).Codigo), ""), .Nome_Fornecedor = If(Pessoas.ContainsKey(E.Ordem_Fornecedor), Pessoas(E.Ordem_Fornecedor).Nome, ""),
             .Codigo_Prod_Serv = If(Produtos.ContainsKey(E.Ordem_Prod_Serv), Produtos(E.Ordem_Prod_Serv).Codigo, ""), .Nome_Prod_Serv = If(Produtos.ContainsKey(E.Ordem_Prod_Serv), Produtos(E.Ordem_Prod_Serv).Nome, ""),
-            .Codigo_Cor = If(Cores.ContainsKey(E.Ordem_Cor), CStr(Cores(E.Ordem_Cor).Codigo), ""), .Nome_Cor = If(Cores.ContainsKey(E.Ordem_Cor), Cores(E.Ordem_Cor).Codigo, ""),
-            .Codigo_Tamanho = If(Tamanhos.ContainsKey(E.Ordem_Tamanho), CStr(Tamanhos(E.Ordem_Tamanho).Codigo), ""), .Nome_Tamanho = If(Tamanhos.ContainsKey(E.Ordem_Tamanho), Tamanhos(E.Ordem_Tamanho).Codigo, ""),
+            .Codigo_Cor = If(Cores.ContainsKey(E.Ordem_Cor), CStr(Cores(E.Ordem_Cor).Codigo), ""), .Nome_Cor = If(Cores.ContainsKey(E.Ordem_Cor), Cores(E.Ordem_Cor).Nome, ""),
+            .Codigo_Tamanho = If(Tamanhos.ContainsKey(E.Ordem_Tamanho), CStr(Tamanhos(E.Ordem_Tamanho).Codigo), ""), .Nome_Tamanho = If(Tamanhos.ContainsKey(E.Ordem_Tamanho), Tamanhos(E.Ordem_Tamanho).Nome, ""),
             .Codigo_Operador = If(Funcionarios.ContainsKey(E.Ordem_Funcionario), CStr(Funcionarios(E.Ordem_Funcionario).Codigo), ""), .Nome_Operador = If(Funcionarios.ContainsKey(E.Ordem_Funcionario), Funcionarios(E.Ordem_Funcionario).Apelido, "")}).ToList()
     End Function
 #End Region
