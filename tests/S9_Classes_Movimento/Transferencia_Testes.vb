@@ -17,4 +17,15 @@ Public Class Transferencia_Testes
         Classe_Saida_Tela_Transferencia.Validar_Itens_Transferencia({Com_Quantidade})
     End Sub
 
+    <Fact>
+    Public Sub Transferencia_Cujo_Movimento_Nao_Grava_Para_Com_O_Erro_E_Nao_Grava_A_Transferencia()
+        Dim Transferencia As New Classe_Saida_Tela_Transferencia(False)
+        Transferencia.Linha = New S9_Classe_Dados.Movimento With {.Ordem_Filial = 1}
+        Transferencia.Controlador_Saida_Transferencia.Linha = New S9_Classe_Dados.Movimento_Transferencias With {.Ordem_Filial_Para = 2}
+        Transferencia.Controlador_Itens.Lista_Adiciona_Linha(New Movimento_Item_Saida With {.Quantidade = 0})
+
+        Assert.Equal("Quantidade", Assert.Throws(Of Campo_Incorreto)(Sub() Transferencia.Iniciar_Transferencia()).Nome_Campo)
+        Assert.Equal(0, Transferencia.Controlador_Saida_Transferencia.Linha.Ordem_Movimento)
+    End Sub
+
 End Class

@@ -292,7 +292,7 @@ Public Class Classe_Movimento_Cotacao_Compra
         End Using
         If Adicionados = 0 Then Return ""
         Pedido.Calcula_Campos_Totalizadores(Nothing)
-        Pedido.Gravar_Linha()
+        Pedido.Gravar()
         Return CStr(Pedido.Linha.Sequencia)
     End Function
 

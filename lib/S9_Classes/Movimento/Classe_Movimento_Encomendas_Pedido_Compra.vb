@@ -131,7 +131,7 @@ Public Class Classe_Movimento_Encomendas_Pedido_Compra
                 Next
             End Using
             Pedido.Calcula_Campos_Totalizadores(Nothing)
-            Pedido.Gravar_Linha()
+            Pedido.Gravar()
             For Each Encomenda In Grupo
                 Encomenda.Ordem_Movimento_Pedido = Pedido.Linha.Ordem
             Next

@@ -118,7 +118,7 @@ Public Class Classe_Movimento_Pedido_Compra_Recebimento_Parcial
             Novos(i).Quantidade = Quantidades(Origens(i))
         Next
         Retorno.Movimento.Calcula_Campos_Totalizadores(Nothing)
-        Retorno.Movimento.Gravar_Linha()
+        Retorno.Movimento.Gravar()
         Return Retorno
     End Function
 

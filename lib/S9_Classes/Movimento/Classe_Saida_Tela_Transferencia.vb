@@ -178,7 +178,7 @@ Public Class Classe_Saida_Tela_Transferencia
     ''' <summary>Writes the movement and its pending transfer, so that items can be entered.</summary>
     Public Sub Iniciar_Transferencia()
         Validar_Destino(Linha.Ordem_Filial, _Controlador_Saida_Transferencia.Linha.Ordem_Filial_Para)
-        Gravar_Linha()
+        Gravar()
         _Controlador_Saida_Transferencia.Linha.Ordem_Movimento = CInt(Linha.Ordem)
         _Controlador_Saida_Transferencia.Gravar_Linha()
     End Sub

@@ -160,7 +160,7 @@ Public Class Classe_Transferencia_Entre_Filiais_Receber_Transferencia
         If Erros.Count > 0 Then
             Throw New Campo_Incorreto("Produtos", String.Join(vbNewLine, Erros.Select(Function(E) E.Key.Linha_Banco_Dados.Codigo & ": " & E.Value.Message)))
         End If
-        Entrada.Gravar_Linha()
+        Entrada.Gravar()
 
         If De_Arquivo Then
             ' The file's transfer is not a row of this database: nothing to mark; the same file is not taken twice in a row.
