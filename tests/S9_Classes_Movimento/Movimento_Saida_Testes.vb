@@ -141,6 +141,16 @@ Public Class Movimento_Saida_Testes
         Next
     End Sub
 
+    <Fact>
+    Public Sub Nota_Ao_Consumidor_Sem_Data_De_Emissao_E_Recusada()
+        Dim Saida As New Classe_Movimento_Saida_Tela_Saida(True)
+        Dim Nota As New Movimento_Documentos_Fiscais With {.Modelo = "02", .Serie = "1", .Numero = "10"}
+        Saida.Controlador_Documentos_Fiscais.Nota_Consumidor = Nota
+        Assert.Equal("Data Emissão Consumidor", Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco)(Sub() Saida.Validar_Dados_Nota_Consumidor()).Nome_Campo)
+        Nota.Data_Emissao = Date.Today
+        Saida.Validar_Dados_Nota_Consumidor()
+    End Sub
+
     Private Shared Function Movimento_Item_Estoque(Estoque As Func(Of Integer, Decimal), ParamArray Itens() As Movimento_Item) As String
         Return Classe_Movimento_Item.Mensagem_Sem_Estoque(Itens, Estoque)
     End Function

@@ -434,7 +434,7 @@ Public Class Classe_Movimento_Saida_Tela_Saida
     Public Sub Validar_Dados_Nota_Consumidor()
         If Controlador_Documentos_Fiscais.Nota_Consumidor Is Nothing Then Controlador_Documentos_Fiscais.Inicializa_Nota_Consumidor()
         Dim Nota = Controlador_Documentos_Fiscais.Nota_Consumidor
-        If Nota.Data_Emissao = Date.MinValue Then Throw New Campo_Obrigatorio_Branco("Data Emissão Consumidor")
+        If Nota.Data_Emissao.GetValueOrDefault() = Date.MinValue Then Throw New Campo_Obrigatorio_Branco("Data Emissão Consumidor")
         If String.IsNullOrWhiteSpace(Nota.Serie) Then Throw New Campo_Obrigatorio_Branco("Série Consumidor")
         If String.IsNullOrWhiteSpace(Nota.Numero) Then Throw New Campo_Obrigatorio_Branco("Nota Consumidor")
     End Sub
