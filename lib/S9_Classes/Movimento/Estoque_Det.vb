@@ -16,11 +16,15 @@ Public Class Estoque_Det
         _Item = Item
     End Sub
 
-    ''' <summary>Writes the item's stock effect; an item not yet written is written with its movement.</summary>
+    ''' <summary>
+    ''' Writes the item's stock effect, and marks its movement's stock effected (Efetivado_Estoque); an item not yet
+    ''' written is written with its movement.
+    ''' </summary>
     Public Sub Salva()
         Dim Linha_Item = _Item.Linha_Banco_Dados
         Linha_Item.Estoque_Efetivado = Linha_Item.Quantidade
         If Linha_Item.Ordem = 0 Then
+            _Movimento.Linha.Efetivado_Estoque = True
             _Movimento.Gravar()
             Exit Sub
         End If
@@ -29,8 +33,14 @@ Public Class Estoque_Det
             Dim Gravado = Contexto.Set(Of View_Movimento_Prod_Serv)().FirstOrDefault(Function(I) I.Ordem = Ordem)
             If Gravado Is Nothing Then Exit Sub
             Gravado.Estoque_Efetivado = Linha_Item.Quantidade
+            Dim Ordem_Movimento = Gravado.Ordem_Movimento
+            Dim Movimento = Contexto.Set(Of Movimento)().FirstOrDefault(Function(M) M.Ordem = Ordem_Movimento)
+            If Movimento IsNot Nothing Then Movimento.Efetivado_Estoque = True
             Contexto.SaveChanges()
         End Using
+        Dim Alterado = _Movimento.Movimento_Alterado
+        _Movimento.Linha.Efetivado_Estoque = True
+        _Movimento.Movimento_Alterado = Alterado
     End Sub
 
 End Class
