@@ -23,7 +23,7 @@ Public Class Classe_Movimento_Ticket
 
     ''' <summary>The lines of the ticket of a sale and its items.</summary>
     Public Shared Function Montar_Linhas(Movimento As Movimento, Itens As IEnumerable(Of Movimento_Item)) As List(Of String)
-        Dim Linhas As New List(Of String) From {"Venda Seq.: " & Movimento.Sequencia & "  " & Movimento.Data.ToString("dd/MM/yyyy")}
+        Dim Linhas As New List(Of String) From {"Venda Seq.: " & Movimento.Sequencia & "  " & Movimento.Data?.ToString("dd/MM/yyyy")}
         If Not String.IsNullOrWhiteSpace(Movimento.NFCE_Cupom_Documento_Cliente) Then
             Linhas.Add("Consumidor: " & Movimento.NFCE_Cupom_Nome_Cliente & " " & Movimento.NFCE_Cupom_Documento_Cliente)
         End If
