@@ -45,6 +45,7 @@ Public Class Movimento_Entrada_Importacao_XML_Testes
         Classe_Importacao_XML.Preencher_Item(Item, Det, 24, True)
         Assert.Equal(2.5D, Item.Preco_Unitario)
         Assert.Equal(3D, Item.Linha_Banco_Dados.Desconto_Valor)
+        Assert.Equal(27D, Item.Preco_Total_Com_Desconto)
         Assert.Equal("1102", Item.Linha_Banco_Dados.CFOP_NF)
         Assert.Equal("102", Item.Linha_Banco_Dados.ICMS_CST_CSOSN)
         Assert.Equal("49", Item.Linha_Banco_Dados.PIS_COFINS_CST)
