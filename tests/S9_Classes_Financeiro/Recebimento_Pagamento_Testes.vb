@@ -118,4 +118,35 @@ Public Class Recebimento_Pagamento_Testes
         Assert.Equal(5, Deposito.Ordem_Cli_For)
     End Sub
 
+    <Fact>
+    Public Sub Parcelas_E_Cheque_Da_Venda_Viram_Contas_Abertas_Do_Movimento_Sem_Duplicar_Ao_Regravar()
+        Dim Codigo As Func(Of [Enum], String) = Function(E) Classe_Financeiro_Contas_Filtros_v2.Codigo(E)
+        Dim Venda As New Classe_Formas_Recebimento_Pagamento_v2(Pagar_Receber.Receber, Tela_De_Origem.Movimento, 5, 2)
+        Venda.Linha.Ordem = 9
+        Venda.Linha.Dinheiro_Valor = 20D
+        Venda.Controlador_Parcelamento.Lista_Formas_Contas.Add(New Financeiro_Formas_Recebimento_Pagamento_Contas_v2 With {.Tipo = Codigo(Tipos_Conta.Carne), .Valor = 50D, .Data_Vencimento = #6/10/2026#})
+        Venda.Controlador_Parcelamento.Lista_Formas_Contas.Add(New Financeiro_Formas_Recebimento_Pagamento_Contas_v2 With {.Tipo = Codigo(Tipos_Conta.Carne), .Valor = 50D, .Data_Vencimento = #7/10/2026#})
+        Venda.Controlador_Cheques.Lista_Formas_Contas.Add(New Financeiro_Formas_Recebimento_Pagamento_Contas_v2 With {.Tipo = Codigo(Tipos_Conta.Cheque_Pre), .Valor = 80D, .Data_Vencimento = #6/20/2026#, .Cheque_Numero = "123"})
+        Dim Movimento As New Movimento With {.Ordem = 1, .Ordem_Cli_For = 5, .Ordem_Filial = 2, .Ordem_Vendedor1 = 4}
+        Dim Contas As New List(Of Financeiro_Contas) From {New Financeiro_Contas With {.Ordem = 1, .Ordem_Pai = 1}}
+        Dim Gravar As Action = Sub()
+                                   For Each Nova In Contas.Where(Function(C) C.Ordem = 0)
+                                       Nova.Ordem = Contas.Max(Function(C) C.Ordem) + 1
+                                   Next
+                               End Sub
+
+        Classe_Formas_Recebimento_Pagamento_v2.Gerar_Contas_Movimento(Venda, Movimento, 3, Contas, Gravar)
+        Classe_Formas_Recebimento_Pagamento_v2.Gerar_Contas_Movimento(Venda, Movimento, 3, Contas, Gravar)
+
+        Dim Da_Venda = Contas.Where(Function(C) C.Ordem_Pai = Movimento.Ordem_Financeiro).ToList()
+        Assert.Equal(4, Contas.Count)
+        Assert.Equal(3, Da_Venda.Count)
+        Assert.Equal(Da_Venda(0).Ordem, Movimento.Ordem_Financeiro)
+        Assert.All(Da_Venda, Sub(C) Assert.True(C.Situacao = Codigo(Situacao_Conta.Em_Aberto) AndAlso C.Pagar_Receber = Codigo(Pagar_Receber.Receber) AndAlso
+                                                C.Ordem_Cli_For = 5 AndAlso C.Ordem_Filial = 2 AndAlso C.Ordem_Vendedor1 = 4 AndAlso C.Ordem_Formas_Recebimento_Pagamento_Origem = 9))
+        Assert.Equal({Codigo(Tipos_Conta.Cheque_Pre), Codigo(Tipos_Conta.Carne), Codigo(Tipos_Conta.Carne)}, Da_Venda.Select(Function(C) C.Tipo))
+        Assert.Equal({80D, 50D, 50D}, Da_Venda.Select(Function(C) C.Valor_Total))
+        Assert.Equal({#6/20/2026#, #6/10/2026#, #7/10/2026#}, Da_Venda.Select(Function(C) C.Data_Vencimento.Value))
+    End Sub
+
 End Class

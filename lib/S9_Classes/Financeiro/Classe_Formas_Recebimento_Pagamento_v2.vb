@@ -619,7 +619,9 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
 #Region "Gravação"
     ''' <summary>
     ''' Writes the settlement as it stands (its figures closed by Confirmar_Recebimento without the checks) with its
-    ''' cheques, card slips and installments. A movement's settlement carries the movement in Linha.Ordem_Movimento.
+    ''' cheques, card slips and installments. A movement's settlement carries the movement in Linha.Ordem_Movimento;
+    ''' its forms then become the movement's open accounts (Gerar_Contas_Movimento), the chart of accounts the
+    ''' movement's operation holds (else the one chosen, Detalhe_Plano_Contas3) theirs.
     ''' </summary>
     Public Sub Gravar_Linha()
         Confirmar_Recebimento(False)
@@ -644,8 +646,61 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
                     .Ordem_Conta_Bancaria = Forma.Ordem_Conta_Bancaria, .Conta_Prevista = Forma.Conta_Prevista})
             Next
             Contexto.SaveChanges()
+            Dim Ordem_Movimento = _Linha.Ordem_Movimento
+            Dim Movimento_Linha = If(Ordem_Movimento = 0, Nothing, Contexto.Set(Of Movimento)().FirstOrDefault(Function(M) M.Ordem = Ordem_Movimento))
+            If Movimento_Linha IsNot Nothing Then
+                Dim Operacao = Contexto.Set(Of View_Movimento_Pesquisa)().Where(Function(M) M.Ordem_Movimento = Ordem_Movimento).Select(Function(M) M.Ordem_Operacao).FirstOrDefault()
+                Dim Plano = CInt(Val(If(Contexto.Set(Of Operacoes)().Where(Function(O) O.Ordem = Operacao).Select(Function(O) O.E_Ordem_Plano_Contas3).FirstOrDefault(), "")))
+                Dim Contas = Contexto.Set(Of Financeiro_Contas)()
+                Contas.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).Load()
+                Gerar_Contas_Movimento(Me, Movimento_Linha, If(Plano <> 0, Plano, CInt(Val(If(Detalhe_Plano_Contas3.Valor_Salvar, 0)))), Contas.Local, Sub() Contexto.SaveChanges())
+                Contexto.SaveChanges()
+                Ordem_Financeiro = Movimento_Linha.Ordem_Financeiro
+            End If
         End Using
         Ocorreu_Alteracao = False
+    End Sub
+
+    ''' <summary>The movement's financial order (Movimento.Ordem_Financeiro) its settlement's accounts were last written under.</summary>
+    Public Property Ordem_Financeiro As Integer
+
+    ''' <summary>
+    ''' The movement's open accounts its settlement (Formas.Linha, written) makes in Contas: its cheques, card slips
+    ''' and installments (cash makes none) each become an open account of the settlement's kind (Pagar_Receber), of
+    ''' the form's kind, person (else the movement's), due date, value and cheque, card and bank data, of the
+    ''' movement's branch and sellers (the settlement's when it names them) and chart of accounts Ordem_Plano_Contas3,
+    ''' with the settlement as origin; the open accounts an earlier writing of it made are replaced. Once written
+    ''' (Gravar) they make one group, the first one's Ordem (Ordem_Pai), which becomes the movement's Ordem_Financeiro.
+    ''' </summary>
+    Public Shared Sub Gerar_Contas_Movimento(Formas As Classe_Formas_Recebimento_Pagamento_v2, Movimento As Movimento, Ordem_Plano_Contas3 As Integer,
+                                             Contas As ICollection(Of Financeiro_Contas), Gravar As Action)
+        Dim Registro = Formas.Linha
+        Dim Aberto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
+        For Each Anterior In Contas.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro.Ordem AndAlso C.Situacao = Aberto).ToList()
+            Contas.Remove(Anterior)
+        Next
+        Dim Data = If(Registro.Data, Date.Today)
+        Dim Novas = Formas.Controlador_Cheques.Lista_Formas_Contas.Concat(Formas.Controlador_Cartoes.Lista_Formas_Contas).Concat(Formas.Controlador_Parcelamento.Lista_Formas_Contas).
+            Select(Function(Forma) New Financeiro_Contas With {
+                .Pagar_Receber = Registro.Pagar_Receber, .Tipo = Forma.Tipo, .Descricao = If(Formas.Descricao_Contas, "Movimento " & Movimento.Sequencia),
+                .Ordem_Cli_For = If(Forma.Ordem_Cli_For <> 0, Forma.Ordem_Cli_For, Movimento.Ordem_Cli_For), .Ordem_Filial = Movimento.Ordem_Filial,
+                .Ordem_Vendedor1 = If(Formas.Ordem_Vendedor1 <> 0, Formas.Ordem_Vendedor1, Movimento.Ordem_Vendedor1),
+                .Ordem_Vendedor2 = If(Formas.Ordem_Vendedor2 <> 0, Formas.Ordem_Vendedor2, Movimento.Ordem_Vendedor2),
+                .Ordem_Plano_Contas3 = Ordem_Plano_Contas3, .Ordem_Caixa = Registro.Ordem_Caixa, .Data_Emissao = Data, .Data_Vencimento = Forma.Data_Vencimento,
+                .Valor_Base = Forma.Valor, .Valor_Total = Forma.Valor, .Valor_Taxa = Forma.Valor_Taxa, .Situacao = Aberto,
+                .Cheque_Numero = Forma.Cheque_Numero, .Cheque_Chave_Unica = Forma.Cheque_Chave_Unica, .Ordem_Banco = Forma.Ordem_Banco,
+                .Cartao_Numero = Forma.Cartao_Numero, .Ordem_Administradora_Cartao = Forma.Ordem_Administradora_Cartao,
+                .Ordem_Conta_Bancaria = Forma.Ordem_Conta_Bancaria, .Conta_Prevista = Forma.Conta_Prevista, .Tela_Origem = Formas.Tela_Origem.ToString(),
+                .Ordem_Formas_Recebimento_Pagamento_Origem = Registro.Ordem}).ToList()
+        For Each Conta In Novas
+            Contas.Add(Conta)
+        Next
+        Gravar()
+        Dim Pai = If(Novas.Count = 0, 0, Novas(0).Ordem)
+        For Each Conta In Novas
+            Conta.Ordem_Pai = Pai
+        Next
+        Movimento.Ordem_Financeiro = Pai
     End Sub
 
     ''' <summary>

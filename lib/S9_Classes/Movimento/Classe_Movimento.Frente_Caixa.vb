@@ -227,6 +227,7 @@ Partial Public Class Classe_Movimento
             If Formas.Linha IsNot Nothing Then
                 Formas.Linha.Ordem_Movimento = Linha.Ordem
                 Formas.Gravar_Linha()
+                Linha.Ordem_Financeiro = Formas.Ordem_Financeiro
                 Formas.Ocorreu_Alteracao = False
             End If
             If Marcado(Linha.Efetivando_Financeiro) Then Linha.Efetivado_Financeiro = True.ToString()
