@@ -621,9 +621,10 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     ''' Writes the settlement as it stands (its figures closed by Confirmar_Recebimento without the checks) with its
     ''' cheques, card slips and installments. A movement's settlement carries the movement in Linha.Ordem_Movimento;
     ''' its forms then become the movement's open accounts (Gerar_Contas_Movimento), the chart of accounts the
-    ''' movement's operation holds (else the one chosen, Detalhe_Plano_Contas3) theirs.
+    ''' movement's operation holds (else the one chosen, Detalhe_Plano_Contas3) theirs; not while Gerar_Contas is off
+    ''' (a movement whose financial part is not effected, such as a quote).
     ''' </summary>
-    Public Sub Gravar_Linha()
+    Public Sub Gravar_Linha(Optional Gerar_Contas As Boolean = True)
         Confirmar_Recebimento(False)
         Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             If _Linha.Ordem = 0 Then
@@ -648,7 +649,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
             Contexto.SaveChanges()
             Dim Ordem_Movimento = _Linha.Ordem_Movimento
             Dim Movimento_Linha = If(Ordem_Movimento = 0, Nothing, Contexto.Set(Of Movimento)().FirstOrDefault(Function(M) M.Ordem = Ordem_Movimento))
-            If Movimento_Linha IsNot Nothing Then
+            If Movimento_Linha IsNot Nothing AndAlso Gerar_Contas Then
                 Dim Operacao = Contexto.Set(Of View_Movimento_Pesquisa)().Where(Function(M) M.Ordem_Movimento = Ordem_Movimento).Select(Function(M) M.Ordem_Operacao).FirstOrDefault()
                 Dim Plano = CInt(Val(If(Contexto.Set(Of Operacoes)().Where(Function(O) O.Ordem = Operacao).Select(Function(O) O.E_Ordem_Plano_Contas3).FirstOrDefault(), "")))
                 Dim Contas = Contexto.Set(Of Financeiro_Contas)()

@@ -226,7 +226,7 @@ Partial Public Class Classe_Movimento
             Dim Formas = Controlador_Formas_Recebimento_Pagamento
             If Formas.Linha IsNot Nothing Then
                 Formas.Linha.Ordem_Movimento = Linha.Ordem
-                Formas.Gravar_Linha()
+                Formas.Gravar_Linha(Marcado(Linha.Efetivando_Financeiro) OrElse Marcado(Linha.Efetivado_Financeiro))
                 Linha.Ordem_Financeiro = Formas.Ordem_Financeiro
                 Formas.Ocorreu_Alteracao = False
             End If
