@@ -118,4 +118,18 @@ Public Class Recebimento_Pagamento_Testes
         Assert.Equal(5, Deposito.Ordem_Cli_For)
     End Sub
 
+    <Fact>
+    Public Sub Baixa_Que_Gerou_Conta_Paga_Do_Cartao_Pode_Ser_Desfeita_Enquanto_Nada_Foi_Baixado_Depois()
+        Dim Conta_Paga = New Classe_Formas_Recebimento_Pagamento_Conta_Paga_Cartao With {.Valor = 50D, .Descricao = "Fatura", .Validou_Dados = True}.
+            Gerar_Conta(1, 1, #5/4/2026#, Tela_De_Origem.Contas_A_Pagar)
+        Dim Cheque As New Financeiro_Contas With {.Valor_Total = 80D, .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)}
+        Assert.False(Classe_Financeiro_Contas_Lancamento_v2.Baixadas_Desde({Conta_Paga, Cheque}))
+
+        ' The cheque made by it was settled by a later settlement.
+        Cheque.Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Efetivada)
+        Cheque.Valor_Pago = 80D
+        Cheque.Ordem_Formas_Recebimento_Pagamento = 9
+        Assert.True(Classe_Financeiro_Contas_Lancamento_v2.Baixadas_Desde({Conta_Paga, Cheque}))
+    End Sub
+
 End Class

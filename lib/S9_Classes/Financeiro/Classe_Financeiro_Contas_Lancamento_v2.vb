@@ -303,7 +303,7 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
             Dim Contas = Contexto.Set(Of Financeiro_Contas)()
             Dim Geradas = Contas.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).ToList()
-            If Geradas.Any(Function(C) C.Situacao <> Aberto OrElse C.Valor_Pago <> 0) Then
+            If Baixadas_Desde(Geradas) Then
                 Throw New Campo_Incorreto("Situação", "Contas geradas neste recebimento já foram baixadas; desfaça-as antes.")
             End If
             Contas.RemoveRange(Geradas)
@@ -325,6 +325,19 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
         End Using
         Acha1(Linha.Ordem, Nothing, True)
     End Sub
+
+    ''' <summary>
+    ''' Whether an account among those a settlement made (Geradas) was settled since, which keeps the settlement from
+    ''' being undone: one no longer open or paid in part. The paid card account the settlement made already settled
+    ''' (Classe_Formas_Recebimento_Pagamento_Conta_Paga_Cartao.Gerar_Conta) is no such account: it has no settlement of
+    ''' its own, which every later settlement writes (Ordem_Formas_Recebimento_Pagamento), and goes with the settlement.
+    ''' </summary>
+    Public Shared Function Baixadas_Desde(Geradas As IEnumerable(Of Financeiro_Contas)) As Boolean
+        Dim Aberto = Codigo(Situacao_Conta.Em_Aberto)
+        Dim Efetivada = Codigo(Situacao_Conta.Efetivada)
+        Return Geradas.Any(Function(C) (C.Situacao <> Aberto OrElse C.Valor_Pago <> 0) AndAlso
+                                       Not (C.Situacao = Efetivada AndAlso C.Ordem_Formas_Recebimento_Pagamento = 0))
+    End Function
 
     ''' <summary>A forecast account as the forecast list shows it.</summary>
     Public Class Conta_Prevista_Item
