@@ -132,4 +132,20 @@ Public Class Recebimento_Pagamento_Testes
         Assert.True(Classe_Financeiro_Contas_Lancamento_v2.Baixadas_Desde({Conta_Paga, Cheque}))
     End Sub
 
+    <Fact>
+    Public Sub Credito_Usado_Na_Baixa_Sai_Do_Credito_Do_Cliente()
+        Dim Credito As New Financeiro_Contas With {.Ordem = 4, .Valor_Total = 100D, .Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Pagar),
+                                                   .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)}
+        Dim Recebimento_Com_Credito = Recebimento(Conta(30D, Date.Today))
+        Recebimento_Com_Credito.Linha.Credito_Valor = 30D
+
+        Dim Entrada = Classe_Financeiro_Contas_Manutencao_v2.Retirar_Credito_Usado(Recebimento_Com_Credito, {Credito}.AsQueryable(),
+            {New View_Financeiro_Credito With {.Ordem_Cli_For = 5, .Ordem_Financeiro_Contas = 4}}.AsQueryable(), 5, 1, #5/4/2026#, "Baixa")
+
+        Assert.Equal(30D, Credito.Valor_Pago)
+        Assert.Equal(4, Entrada.Ordem_Financeiro_Contas)
+        Assert.Equal(30D, Entrada.Valor)
+        Assert.Equal(CInt(Credito_Fornecedor_Acao_Valor_Movimentado.Retirada_Empresa_Para_Cliente).ToString(), Entrada.Acao)
+    End Sub
+
 End Class

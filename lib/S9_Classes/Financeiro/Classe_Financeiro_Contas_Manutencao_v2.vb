@@ -128,6 +128,9 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
             If Not Recebeu Then Return False
 
             Dim Registro = Formas.Linha
+            Dim Cliente = If(Registro.Ordem_Cli_For <> 0, Registro.Ordem_Cli_For, Primeira.Ordem_Cli_For)
+            Dim Credito = Retirar_Credito_Usado(Formas, Contas, Contexto.Set(Of View_Financeiro_Credito)(), Cliente, Primeira.Ordem_Filial, Data, If(Formas.Descricao_Contas, Primeira.Descricao))
+            If Credito IsNot Nothing Then Contexto.Set(Of View_Financeiro_Credito)().Add(Credito)
             Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Add(Registro)
             Contexto.SaveChanges()
             For Each Conta In Liquidadas
@@ -187,6 +190,22 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
             Lancamento.Ordem_Cli_For = Ordem_Cli_For
         Next
     End Sub
+
+    ''' <summary>
+    ''' The customer's credit the settlement used (Linha.Credito_Valor) taken off his open credit as a credit given back
+    ''' takes it (Classe_Financeiro_Credito_Lancamento.Retirar_Credito on the open credit accounts of Ordem_Cli_For, which
+    ''' raises Campo_Incorreto when the credit open is less): the credit entry of it, Nothing when no credit was used.
+    ''' </summary>
+    Public Shared Function Retirar_Credito_Usado(Formas As Classe_Formas_Recebimento_Pagamento_v2, Contas As IQueryable(Of Financeiro_Contas),
+                                                 Entradas As IQueryable(Of View_Financeiro_Credito), Ordem_Cli_For As Integer, Ordem_Filial As Integer,
+                                                 Data As Date, Descricao As String) As View_Financeiro_Credito
+        Dim Valor = Formas.Linha.Credito_Valor
+        If Valor <= 0 Then Return Nothing
+        Dim Primeira = Classe_Financeiro_Credito_Lancamento.Retirar_Credito(Classe_Financeiro_Credito_Lancamento.Contas_Credito_Abertas(Contas, Entradas, Ordem_Cli_For), Valor, Data)
+        Return New View_Financeiro_Credito With {
+            .Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Ordem_Cli_For, .Ordem_Financeiro_Contas = Primeira.Ordem, .Data = Data, .Valor = Valor,
+            .Descricao = Descricao, .Acao = CInt(Credito_Fornecedor_Acao_Valor_Movimentado.Retirada_Empresa_Para_Cliente).ToString()}
+    End Function
 
     ''' <summary>
     ''' Throws when the boleto and booklet slips already made in the branch (receivable accounts of kind Boleto or Carnê
