@@ -148,4 +148,21 @@ Public Class Recebimento_Pagamento_Testes
         Assert.Equal(CInt(Credito_Fornecedor_Acao_Valor_Movimentado.Retirada_Empresa_Para_Cliente).ToString(), Entrada.Acao)
     End Sub
 
+    <Fact>
+    Public Sub Troco_Transformado_Em_Credito_Vira_Credito_Do_Cliente_E_Nao_Sai_Do_Caixa()
+        Dim Com_Troco = Recebimento(Conta(90D, Date.Today))
+        Com_Troco.Linha.Dinheiro_Valor = 100D
+        Com_Troco.Confirmar_Recebimento(False)
+        Assert.Null(Classe_Financeiro_Contas_Manutencao_v2.Troco_Em_Credito(Com_Troco, 5, 1, #5/4/2026#, "Baixa"))
+        Assert.Equal(10D, Com_Troco.Linha.Troco)
+
+        Com_Troco.Transforma_Troco_Em_Credito = True
+        Dim Credito = Classe_Financeiro_Contas_Manutencao_v2.Troco_Em_Credito(Com_Troco, 5, 1, #5/4/2026#, "Baixa")
+
+        Assert.Equal(10D, Credito.Valor_Total)
+        Assert.Equal(Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Pagar), Credito.Pagar_Receber)
+        Assert.Equal(5, Credito.Ordem_Cli_For)
+        Assert.Equal(0D, Com_Troco.Linha.Troco)
+    End Sub
+
 End Class

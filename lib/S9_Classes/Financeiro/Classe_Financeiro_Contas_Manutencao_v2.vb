@@ -129,10 +129,18 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
 
             Dim Registro = Formas.Linha
             Dim Cliente = If(Registro.Ordem_Cli_For <> 0, Registro.Ordem_Cli_For, Primeira.Ordem_Cli_For)
-            Dim Credito = Retirar_Credito_Usado(Formas, Contas, Contexto.Set(Of View_Financeiro_Credito)(), Cliente, Primeira.Ordem_Filial, Data, If(Formas.Descricao_Contas, Primeira.Descricao))
+            Dim Descricao = If(Formas.Descricao_Contas, Primeira.Descricao)
+            Dim Credito = Retirar_Credito_Usado(Formas, Contas, Contexto.Set(Of View_Financeiro_Credito)(), Cliente, Primeira.Ordem_Filial, Data, Descricao)
             If Credito IsNot Nothing Then Contexto.Set(Of View_Financeiro_Credito)().Add(Credito)
+            Dim Credito_Troco = Troco_Em_Credito(Formas, Cliente, Primeira.Ordem_Filial, Data, Descricao)
+            If Credito_Troco IsNot Nothing Then Contas.Add(Credito_Troco)
             Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Add(Registro)
             Contexto.SaveChanges()
+            If Credito_Troco IsNot Nothing Then
+                Contexto.Set(Of View_Financeiro_Credito)().Add(New View_Financeiro_Credito With {
+                    .Ordem_Filial = Credito_Troco.Ordem_Filial, .Ordem_Cli_For = Cliente, .Ordem_Financeiro_Contas = Credito_Troco.Ordem, .Data = Data,
+                    .Valor = Credito_Troco.Valor_Total, .Descricao = Descricao, .Acao = CInt(Credito_Fornecedor_Acao_Valor_Movimentado.Pagamento_Cliente_Para_Empresa).ToString()})
+            End If
             For Each Conta In Liquidadas
                 Conta.Ordem_Formas_Recebimento_Pagamento = Registro.Ordem
             Next
@@ -205,6 +213,24 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
         Return New View_Financeiro_Credito With {
             .Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Ordem_Cli_For, .Ordem_Financeiro_Contas = Primeira.Ordem, .Data = Data, .Valor = Valor,
             .Descricao = Descricao, .Acao = CInt(Credito_Fornecedor_Acao_Valor_Movimentado.Retirada_Empresa_Para_Cliente).ToString()}
+    End Function
+
+    ''' <summary>
+    ''' The change of a receipt the customer keeps as credit (Transforma_Troco_Em_Credito) instead of taking it: it is no
+    ''' longer change paid out (Linha.Troco, which the register counts as money gone) and becomes the customer's credit,
+    ''' the open payable of its value to Ordem_Cli_For a credit left by the customer makes (Classe_Financeiro_Credito_Lancamento),
+    ''' under the change's account of the settings (Detalhe_Plano_Contas3_Troco). Nothing when no change is kept.
+    ''' </summary>
+    Public Shared Function Troco_Em_Credito(Formas As Classe_Formas_Recebimento_Pagamento_v2, Ordem_Cli_For As Integer, Ordem_Filial As Integer,
+                                            Data As Date, Descricao As String) As Financeiro_Contas
+        Dim Troco = Formas.Linha.Troco
+        If Not Formas.Transforma_Troco_Em_Credito OrElse Troco <= 0 OrElse Formas.Tipo_Recebimento_Pagamento <> Pagar_Receber.Receber Then Return Nothing
+        Formas.Linha.Troco = 0
+        Return New Financeiro_Contas With {
+            .Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Pagar), .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto),
+            .Tela_Origem = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_De_Origem.Financeiro_Credito_Cliente), .Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Ordem_Cli_For,
+            .Ordem_Plano_Contas3 = CInt(Val(If(Formas.Configuracoes.Detalhe_Plano_Contas3_Troco.Valor_Salvar, 0))), .Data_Emissao = Data, .Data_Vencimento = Data,
+            .Descricao = Descricao, .Valor_Base = Troco, .Valor_Total = Troco}
     End Function
 
     ''' <summary>
