@@ -165,4 +165,24 @@ Public Class Recebimento_Pagamento_Testes
         Assert.Equal(0D, Com_Troco.Linha.Troco)
     End Sub
 
+    <Fact>
+    Public Sub Valores_Em_Conta_Caderno_E_Conta_Bancaria_Viram_Lancamentos()
+        Dim Controlador = Recebimento(Conta(100D, Date.Today))
+        Controlador.Linha.Conta_Caderno_Valor = 60D
+        Controlador.Linha.Conta_Bancaria_Valor = 40D
+        Assert.Equal("Conta Bancária", Assert.Throws(Of Campo_Obrigatorio_Branco)(
+            Sub() Classe_Financeiro_Contas_Manutencao_v2.Lancamento_Bancario(Controlador, 5, 1, #5/4/2026#, "Baixa", Tela_De_Origem.Contas_A_Receber)).Nome_Campo)
+
+        Dim Caderno = Classe_Financeiro_Contas_Manutencao_v2.Lancamento_Conta_Caderno(Controlador, 5, 1, #5/4/2026#, "Baixa")
+        Controlador.Detalhe_Conta_Bancaria.Valor_Salvar = 3
+        Dim Bancario = Classe_Financeiro_Contas_Manutencao_v2.Lancamento_Bancario(Controlador, 5, 1, #5/4/2026#, "Baixa", Tela_De_Origem.Contas_A_Receber)
+
+        Assert.Equal(60D, Caderno.Valor_Base)
+        Assert.Equal(5, Caderno.Ordem_Cli_For)
+        Assert.Equal("S", Caderno.Tipo_Operacao)
+        Assert.Equal(40D, Bancario.Valor)
+        Assert.Equal(3, Bancario.Ordem_Conta_Bancaria)
+        Assert.Equal(Classe_Financeiro_Contas_Filtros_v2.Codigo(Credito_Debito.Credito), Bancario.Credito_Debito)
+    End Sub
+
 End Class

@@ -1,6 +1,7 @@
 Imports System.Collections.ObjectModel
 Imports S9_Ambiente.Enumerador.Financeiro
 Imports S9_Classe_Dados
+Imports S9_Excecao.Excecoes.Validacao
 
 ''' <summary>
 ''' The accounts of the payables/receivables maintenance: the accounts controller that settles the accounts chosen
@@ -134,6 +135,10 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
             If Credito IsNot Nothing Then Contexto.Set(Of View_Financeiro_Credito)().Add(Credito)
             Dim Credito_Troco = Troco_Em_Credito(Formas, Cliente, Primeira.Ordem_Filial, Data, Descricao)
             If Credito_Troco IsNot Nothing Then Contas.Add(Credito_Troco)
+            Dim Caderno = Lancamento_Conta_Caderno(Formas, Cliente, Primeira.Ordem_Filial, Data, Descricao)
+            If Caderno IsNot Nothing Then Contexto.Set(Of View_Financeiro_Contas_Busca_Conta_Caderno)().Add(Caderno)
+            Dim Bancario = Lancamento_Bancario(Formas, Cliente, Primeira.Ordem_Filial, Data, Descricao, Tela_Origem)
+            If Bancario IsNot Nothing Then Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)().Add(Bancario)
             Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Add(Registro)
             Contexto.SaveChanges()
             If Credito_Troco IsNot Nothing Then
@@ -231,6 +236,37 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
             .Tela_Origem = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_De_Origem.Financeiro_Credito_Cliente), .Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Ordem_Cli_For,
             .Ordem_Plano_Contas3 = CInt(Val(If(Formas.Configuracoes.Detalhe_Plano_Contas3_Troco.Valor_Salvar, 0))), .Data_Emissao = Data, .Data_Vencimento = Data,
             .Descricao = Descricao, .Valor_Base = Troco, .Valor_Total = Troco}
+    End Function
+
+    ''' <summary>
+    ''' The settlement's tab-account amount (Conta_Caderno_Valor) put on the tab account of the customer Ordem_Cli_For to
+    ''' be paid later: an open purchase entry of the value, checked and filled as the tab entries are
+    ''' (Classe_Financeiro_Conta_Caderno_v2.Preencher_Linha). Receipts only; Nothing when the tab account was not used.
+    ''' </summary>
+    Public Shared Function Lancamento_Conta_Caderno(Formas As Classe_Formas_Recebimento_Pagamento_v2, Ordem_Cli_For As Integer, Ordem_Filial As Integer,
+                                                    Data As Date, Descricao As String) As View_Financeiro_Contas_Busca_Conta_Caderno
+        If Formas.Linha.Conta_Caderno_Valor <= 0 OrElse Formas.Tipo_Recebimento_Pagamento <> Pagar_Receber.Receber Then Return Nothing
+        Dim Lancamento As New View_Financeiro_Contas_Busca_Conta_Caderno With {
+            .Data_Emissao = Data, .Descricao = Descricao, .Valor_Base = Formas.Linha.Conta_Caderno_Valor, .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)}
+        Classe_Financeiro_Conta_Caderno_v2.Preencher_Linha(Lancamento, Ordem_Filial, Ordem_Cli_For, Formas.Ordem_Vendedor1, Formas.Ordem_Vendedor2, 0, Nothing, 0, 0, 0, Nothing,
+                                                           S9_Ambiente.Enumerador.Tipo_Operacao.Saida)
+        Return Lancamento
+    End Function
+
+    ''' <summary>
+    ''' The settlement's bank-account amount (Conta_Bancaria_Valor) as an entry in the bank account chosen
+    ''' (Detalhe_Conta_Bancaria, required as for every bank entry): money in (credit) for a receipt, out (debit) for a
+    ''' payment. Nothing when the bank account was not used.
+    ''' </summary>
+    Public Shared Function Lancamento_Bancario(Formas As Classe_Formas_Recebimento_Pagamento_v2, Ordem_Cli_For As Integer, Ordem_Filial As Integer,
+                                               Data As Date, Descricao As String, Tela_Origem As Tela_De_Origem) As Financeiro_Contas_Bancarias_Lancamentos
+        If Formas.Linha.Conta_Bancaria_Valor <= 0 Then Return Nothing
+        Dim Conta = CInt(Val(If(Formas.Detalhe_Conta_Bancaria.Valor_Salvar, 0)))
+        If Conta = 0 Then Throw New Campo_Obrigatorio_Branco("Conta Bancária")
+        Return New Financeiro_Contas_Bancarias_Lancamentos With {
+            .Ordem_Conta_Bancaria = Conta, .Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Ordem_Cli_For, .Data_Emissao = Data, .Data_Gravacao = Date.Now,
+            .Descricao = Descricao, .Valor = Formas.Linha.Conta_Bancaria_Valor, .Tela_Origem = Tela_Origem.ToString(),
+            .Credito_Debito = Classe_Financeiro_Contas_Filtros_v2.Codigo(If(Formas.Tipo_Recebimento_Pagamento = Pagar_Receber.Pagar, Credito_Debito.Debito, Credito_Debito.Credito))}
     End Function
 
     ''' <summary>
