@@ -149,4 +149,71 @@ Public Class Recebimento_Pagamento_Testes
         Assert.Equal({#6/20/2026#, #6/10/2026#, #7/10/2026#}, Da_Venda.Select(Function(C) C.Data_Vencimento.Value))
     End Sub
 
+    <Fact>
+    Public Sub Baixa_Que_Gerou_Conta_Paga_Do_Cartao_Pode_Ser_Desfeita_Enquanto_Nada_Foi_Baixado_Depois()
+        Dim Conta_Paga = New Classe_Formas_Recebimento_Pagamento_Conta_Paga_Cartao With {.Valor = 50D, .Descricao = "Fatura", .Validou_Dados = True}.
+            Gerar_Conta(1, 1, #5/4/2026#, Tela_De_Origem.Contas_A_Pagar)
+        Dim Cheque As New Financeiro_Contas With {.Valor_Total = 80D, .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)}
+        Assert.False(Classe_Financeiro_Contas_Lancamento_v2.Baixadas_Desde({Conta_Paga, Cheque}))
+
+        ' The cheque made by it was settled by a later settlement.
+        Cheque.Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Efetivada)
+        Cheque.Valor_Pago = 80D
+        Cheque.Ordem_Formas_Recebimento_Pagamento = 9
+        Assert.True(Classe_Financeiro_Contas_Lancamento_v2.Baixadas_Desde({Conta_Paga, Cheque}))
+    End Sub
+
+    <Fact>
+    Public Sub Credito_Usado_Na_Baixa_Sai_Do_Credito_Do_Cliente()
+        Dim Credito As New Financeiro_Contas With {.Ordem = 4, .Valor_Total = 100D, .Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Pagar),
+                                                   .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)}
+        Dim Recebimento_Com_Credito = Recebimento(Conta(30D, Date.Today))
+        Recebimento_Com_Credito.Linha.Credito_Valor = 30D
+
+        Dim Entrada = Classe_Financeiro_Contas_Manutencao_v2.Retirar_Credito_Usado(Recebimento_Com_Credito, {Credito}.AsQueryable(),
+            {New View_Financeiro_Credito With {.Ordem_Cli_For = 5, .Ordem_Financeiro_Contas = 4}}.AsQueryable(), 5, 1, #5/4/2026#, "Baixa")
+
+        Assert.Equal(30D, Credito.Valor_Pago)
+        Assert.Equal(4, Entrada.Ordem_Financeiro_Contas)
+        Assert.Equal(30D, Entrada.Valor)
+        Assert.Equal(CInt(Credito_Fornecedor_Acao_Valor_Movimentado.Retirada_Empresa_Para_Cliente).ToString(), Entrada.Acao)
+    End Sub
+
+    <Fact>
+    Public Sub Troco_Transformado_Em_Credito_Vira_Credito_Do_Cliente_E_Nao_Sai_Do_Caixa()
+        Dim Com_Troco = Recebimento(Conta(90D, Date.Today))
+        Com_Troco.Linha.Dinheiro_Valor = 100D
+        Com_Troco.Confirmar_Recebimento(False)
+        Assert.Null(Classe_Financeiro_Contas_Manutencao_v2.Troco_Em_Credito(Com_Troco, 5, 1, #5/4/2026#, "Baixa"))
+        Assert.Equal(10D, Com_Troco.Linha.Troco)
+
+        Com_Troco.Transforma_Troco_Em_Credito = True
+        Dim Credito = Classe_Financeiro_Contas_Manutencao_v2.Troco_Em_Credito(Com_Troco, 5, 1, #5/4/2026#, "Baixa")
+
+        Assert.Equal(10D, Credito.Valor_Total)
+        Assert.Equal(Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Pagar), Credito.Pagar_Receber)
+        Assert.Equal(5, Credito.Ordem_Cli_For)
+        Assert.Equal(0D, Com_Troco.Linha.Troco)
+    End Sub
+
+    <Fact>
+    Public Sub Valores_Em_Conta_Caderno_E_Conta_Bancaria_Viram_Lancamentos()
+        Dim Controlador = Recebimento(Conta(100D, Date.Today))
+        Controlador.Linha.Conta_Caderno_Valor = 60D
+        Controlador.Linha.Conta_Bancaria_Valor = 40D
+        Assert.Equal("Conta Bancária", Assert.Throws(Of Campo_Obrigatorio_Branco)(
+            Sub() Classe_Financeiro_Contas_Manutencao_v2.Lancamento_Bancario(Controlador, 5, 1, #5/4/2026#, "Baixa", Tela_De_Origem.Contas_A_Receber)).Nome_Campo)
+
+        Dim Caderno = Classe_Financeiro_Contas_Manutencao_v2.Lancamento_Conta_Caderno(Controlador, 5, 1, #5/4/2026#, "Baixa")
+        Controlador.Detalhe_Conta_Bancaria.Valor_Salvar = 3
+        Dim Bancario = Classe_Financeiro_Contas_Manutencao_v2.Lancamento_Bancario(Controlador, 5, 1, #5/4/2026#, "Baixa", Tela_De_Origem.Contas_A_Receber)
+
+        Assert.Equal(60D, Caderno.Valor_Base)
+        Assert.Equal(5, Caderno.Ordem_Cli_For)
+        Assert.Equal("S", Caderno.Tipo_Operacao)
+        Assert.Equal(40D, Bancario.Valor)
+        Assert.Equal(3, Bancario.Ordem_Conta_Bancaria)
+        Assert.Equal(Classe_Financeiro_Contas_Filtros_v2.Codigo(Credito_Debito.Credito), Bancario.Credito_Debito)
+    End Sub
+
 End Class

@@ -1,6 +1,7 @@
 Imports System.Collections.ObjectModel
 Imports S9_Ambiente.Enumerador.Financeiro
 Imports S9_Classe_Dados
+Imports S9_Excecao.Excecoes.Validacao
 
 ''' <summary>
 ''' The accounts of the payables/receivables maintenance: the accounts controller that settles the accounts chosen
@@ -128,8 +129,23 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
             If Not Recebeu Then Return False
 
             Dim Registro = Formas.Linha
+            Dim Cliente = If(Registro.Ordem_Cli_For <> 0, Registro.Ordem_Cli_For, Primeira.Ordem_Cli_For)
+            Dim Descricao = If(Formas.Descricao_Contas, Primeira.Descricao)
+            Dim Credito = Retirar_Credito_Usado(Formas, Contas, Contexto.Set(Of View_Financeiro_Credito)(), Cliente, Primeira.Ordem_Filial, Data, Descricao)
+            If Credito IsNot Nothing Then Contexto.Set(Of View_Financeiro_Credito)().Add(Credito)
+            Dim Credito_Troco = Troco_Em_Credito(Formas, Cliente, Primeira.Ordem_Filial, Data, Descricao)
+            If Credito_Troco IsNot Nothing Then Contas.Add(Credito_Troco)
+            Dim Caderno = Lancamento_Conta_Caderno(Formas, Cliente, Primeira.Ordem_Filial, Data, Descricao)
+            If Caderno IsNot Nothing Then Contexto.Set(Of View_Financeiro_Contas_Busca_Conta_Caderno)().Add(Caderno)
+            Dim Bancario = Lancamento_Bancario(Formas, Cliente, Primeira.Ordem_Filial, Data, Descricao, Tela_Origem)
+            If Bancario IsNot Nothing Then Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)().Add(Bancario)
             Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Add(Registro)
             Contexto.SaveChanges()
+            If Credito_Troco IsNot Nothing Then
+                Contexto.Set(Of View_Financeiro_Credito)().Add(New View_Financeiro_Credito With {
+                    .Ordem_Filial = Credito_Troco.Ordem_Filial, .Ordem_Cli_For = Cliente, .Ordem_Financeiro_Contas = Credito_Troco.Ordem, .Data = Data,
+                    .Valor = Credito_Troco.Valor_Total, .Descricao = Descricao, .Acao = CInt(Credito_Fornecedor_Acao_Valor_Movimentado.Pagamento_Cliente_Para_Empresa).ToString()})
+            End If
             For Each Conta In Liquidadas
                 Conta.Ordem_Formas_Recebimento_Pagamento = Registro.Ordem
             Next
@@ -187,6 +203,71 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
             Lancamento.Ordem_Cli_For = Ordem_Cli_For
         Next
     End Sub
+
+    ''' <summary>
+    ''' The customer's credit the settlement used (Linha.Credito_Valor) taken off his open credit as a credit given back
+    ''' takes it (Classe_Financeiro_Credito_Lancamento.Retirar_Credito on the open credit accounts of Ordem_Cli_For, which
+    ''' raises Campo_Incorreto when the credit open is less): the credit entry of it, Nothing when no credit was used.
+    ''' </summary>
+    Public Shared Function Retirar_Credito_Usado(Formas As Classe_Formas_Recebimento_Pagamento_v2, Contas As IQueryable(Of Financeiro_Contas),
+                                                 Entradas As IQueryable(Of View_Financeiro_Credito), Ordem_Cli_For As Integer, Ordem_Filial As Integer,
+                                                 Data As Date, Descricao As String) As View_Financeiro_Credito
+        Dim Valor = Formas.Linha.Credito_Valor
+        If Valor <= 0 Then Return Nothing
+        Dim Primeira = Classe_Financeiro_Credito_Lancamento.Retirar_Credito(Classe_Financeiro_Credito_Lancamento.Contas_Credito_Abertas(Contas, Entradas, Ordem_Cli_For), Valor, Data)
+        Return New View_Financeiro_Credito With {
+            .Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Ordem_Cli_For, .Ordem_Financeiro_Contas = Primeira.Ordem, .Data = Data, .Valor = Valor,
+            .Descricao = Descricao, .Acao = CInt(Credito_Fornecedor_Acao_Valor_Movimentado.Retirada_Empresa_Para_Cliente).ToString()}
+    End Function
+
+    ''' <summary>
+    ''' The change of a receipt the customer keeps as credit (Transforma_Troco_Em_Credito) instead of taking it: it is no
+    ''' longer change paid out (Linha.Troco, which the register counts as money gone) and becomes the customer's credit,
+    ''' the open payable of its value to Ordem_Cli_For a credit left by the customer makes (Classe_Financeiro_Credito_Lancamento),
+    ''' under the change's account of the settings (Detalhe_Plano_Contas3_Troco). Nothing when no change is kept.
+    ''' </summary>
+    Public Shared Function Troco_Em_Credito(Formas As Classe_Formas_Recebimento_Pagamento_v2, Ordem_Cli_For As Integer, Ordem_Filial As Integer,
+                                            Data As Date, Descricao As String) As Financeiro_Contas
+        Dim Troco = Formas.Linha.Troco
+        If Not Formas.Transforma_Troco_Em_Credito OrElse Troco <= 0 OrElse Formas.Tipo_Recebimento_Pagamento <> Pagar_Receber.Receber Then Return Nothing
+        Formas.Linha.Troco = 0
+        Return New Financeiro_Contas With {
+            .Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Pagar), .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto),
+            .Tela_Origem = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_De_Origem.Financeiro_Credito_Cliente), .Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Ordem_Cli_For,
+            .Ordem_Plano_Contas3 = CInt(Val(If(Formas.Configuracoes.Detalhe_Plano_Contas3_Troco.Valor_Salvar, 0))), .Data_Emissao = Data, .Data_Vencimento = Data,
+            .Descricao = Descricao, .Valor_Base = Troco, .Valor_Total = Troco}
+    End Function
+
+    ''' <summary>
+    ''' The settlement's tab-account amount (Conta_Caderno_Valor) put on the tab account of the customer Ordem_Cli_For to
+    ''' be paid later: an open purchase entry of the value, checked and filled as the tab entries are
+    ''' (Classe_Financeiro_Conta_Caderno_v2.Preencher_Linha). Receipts only; Nothing when the tab account was not used.
+    ''' </summary>
+    Public Shared Function Lancamento_Conta_Caderno(Formas As Classe_Formas_Recebimento_Pagamento_v2, Ordem_Cli_For As Integer, Ordem_Filial As Integer,
+                                                    Data As Date, Descricao As String) As View_Financeiro_Contas_Busca_Conta_Caderno
+        If Formas.Linha.Conta_Caderno_Valor <= 0 OrElse Formas.Tipo_Recebimento_Pagamento <> Pagar_Receber.Receber Then Return Nothing
+        Dim Lancamento As New View_Financeiro_Contas_Busca_Conta_Caderno With {
+            .Data_Emissao = Data, .Descricao = Descricao, .Valor_Base = Formas.Linha.Conta_Caderno_Valor, .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)}
+        Classe_Financeiro_Conta_Caderno_v2.Preencher_Linha(Lancamento, Ordem_Filial, Ordem_Cli_For, Formas.Ordem_Vendedor1, Formas.Ordem_Vendedor2, 0, Nothing, 0, 0, 0, Nothing,
+                                                           S9_Ambiente.Enumerador.Tipo_Operacao.Saida)
+        Return Lancamento
+    End Function
+
+    ''' <summary>
+    ''' The settlement's bank-account amount (Conta_Bancaria_Valor) as an entry in the bank account chosen
+    ''' (Detalhe_Conta_Bancaria, required as for every bank entry): money in (credit) for a receipt, out (debit) for a
+    ''' payment. Nothing when the bank account was not used.
+    ''' </summary>
+    Public Shared Function Lancamento_Bancario(Formas As Classe_Formas_Recebimento_Pagamento_v2, Ordem_Cli_For As Integer, Ordem_Filial As Integer,
+                                               Data As Date, Descricao As String, Tela_Origem As Tela_De_Origem) As Financeiro_Contas_Bancarias_Lancamentos
+        If Formas.Linha.Conta_Bancaria_Valor <= 0 Then Return Nothing
+        Dim Conta = CInt(Val(If(Formas.Detalhe_Conta_Bancaria.Valor_Salvar, 0)))
+        If Conta = 0 Then Throw New Campo_Obrigatorio_Branco("Conta Bancária")
+        Return New Financeiro_Contas_Bancarias_Lancamentos With {
+            .Ordem_Conta_Bancaria = Conta, .Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Ordem_Cli_For, .Data_Emissao = Data, .Data_Gravacao = Date.Now,
+            .Descricao = Descricao, .Valor = Formas.Linha.Conta_Bancaria_Valor, .Tela_Origem = Tela_Origem.ToString(),
+            .Credito_Debito = Classe_Financeiro_Contas_Filtros_v2.Codigo(If(Formas.Tipo_Recebimento_Pagamento = Pagar_Receber.Pagar, Credito_Debito.Debito, Credito_Debito.Credito))}
+    End Function
 
     ''' <summary>
     ''' Throws when the boleto and booklet slips already made in the branch (receivable accounts of kind Boleto or Carnê
