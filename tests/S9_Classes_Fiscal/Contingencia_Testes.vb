@@ -21,4 +21,14 @@ Public Class Contingencia_Testes
         Classe_NFe_Contingencia.Validar(New NFe_Contingencia With {.Tipo_Contingencia = "1"})
     End Sub
 
+    <Fact>
+    Public Sub Contingencia_Da_NFCe_Muda_So_O_Modo_Da_NFCe_Da_Filial()
+        Dim Filial As New Filiais With {.NFe_Tipo_Emissao = NFe_Tipo_Emissao.Normal, .NFCe_Tipo_Emissao = NFe_Tipo_Emissao.Normal}
+        Classe_NFe_Contingencia.Aplicar(Filial, New NFe_Contingencia With {.Modelo = "65", .Tipo_Contingencia = CStr(CInt(NFe_Tipo_Emissao.Contingencia_OffLine))})
+        Assert.Equal(CInt(NFe_Tipo_Emissao.Contingencia_OffLine), Filial.NFCe_Tipo_Emissao)
+        Assert.Equal(CInt(NFe_Tipo_Emissao.Normal), Filial.NFe_Tipo_Emissao)
+        Classe_NFe_Contingencia.Aplicar(Filial, New NFe_Contingencia With {.Modelo = "55", .Tipo_Contingencia = CStr(CInt(NFe_Tipo_Emissao.SVC_AN))})
+        Assert.Equal(CInt(NFe_Tipo_Emissao.SVC_AN), Filial.NFe_Tipo_Emissao)
+    End Sub
+
 End Class

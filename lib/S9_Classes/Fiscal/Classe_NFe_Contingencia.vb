@@ -41,11 +41,27 @@ Public Class Classe_NFe_Contingencia
         Return CInt(Ambiente.Filial_Atual.Instancia.Ordem)
     End Function
 
-    ''' <summary>Validates the change (Validar) and writes it with the server's date.</summary>
+    ''' <summary>
+    ''' Validates the change (Validar) and writes it with the server's date; the branch then takes the mode (Aplicar), in
+    ''' its row and in the current branch, which the movement and web service screens read.
+    ''' </summary>
     Public Overrides Sub Gravar_Linha()
         Validar(Linha)
         Linha.Data = MSSQL_GetDate()
         MyBase.Gravar_Linha()
+        Dim Ordem_Filial = Linha.Ordem_Filial
+        Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+            Aplicar(Contexto.Set(Of Filiais)().FirstOrDefault(Function(F) F.Ordem = Ordem_Filial), Linha)
+            Contexto.SaveChanges()
+        End Using
+        If Ordem_Filial_Atual() = Ordem_Filial Then Aplicar(Ambiente.Filial_Atual.Instancia, Linha)
+    End Sub
+
+    ''' <summary>The branch's mode of the change's model: NFCe_Tipo_Emissao for the NFC-e (65), else NFe_Tipo_Emissao.</summary>
+    Public Shared Sub Aplicar(Filial As Object, Linha As NFe_Contingencia)
+        If Filial Is Nothing Then Exit Sub
+        Dim Tipo = CInt(Val(Linha.Tipo_Contingencia))
+        If Linha.Modelo = "65" Then Filial.NFCe_Tipo_Emissao = Tipo Else Filial.NFe_Tipo_Emissao = Tipo
     End Sub
 
     ''' <summary>
