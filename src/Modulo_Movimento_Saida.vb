@@ -383,7 +383,7 @@ Public Module Modulo_Movimento_Saida
         Rel.Cidade_Estado.Text = Filial.Cidade & "/" & Filial.UF
         Rel.Cnpj_Filial.Text = Filial.CNPJ
         Rel.Fone.Text = Filial.Telefone
-        Rel.Inscricao.Text = Filial.Inscricao_Estadual
+        Rel.Inscricao.Text = Filial.IE
         Rel.data.Text = Date.Today
         If Not String.IsNullOrWhiteSpace(Contas(0).Cidade_Cli_For_Cob) Then
             Rel.Endereco_Cli_For.DataField = "Endereco_Cli_For_Cob"

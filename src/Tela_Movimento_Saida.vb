@@ -85,7 +85,7 @@ Partial Public Class Tela_Movimento_Saida
             Case S9_Ambiente.Enumerador.Movimento.Telas.Telas_Movimento.Movimento_Saida
                 _Tela_Enum = S9_Ambiente.Enumerador.Tela_Origem_Logs.Saidas
                 ' A blank branch name for this variant falls back to a fixed label.
-                Nome_saida = If(String.IsNullOrWhiteSpace(Ambiente.Filial_Atual.Instancia.Nome_Saidas), "Saídas", Ambiente.Filial_Atual.Instancia.Nome_Saidas)
+                Nome_saida = If(String.IsNullOrWhiteSpace(Ambiente.Filial_Atual.Instancia.Nome_Saidas_1), "Saídas", Ambiente.Filial_Atual.Instancia.Nome_Saidas_1)
 
             Case S9_Ambiente.Enumerador.Movimento.Telas.Telas_Movimento.Movimento_Venda_Rapida
                 _Tela_Enum = S9_Ambiente.Enumerador.Tela_Origem_Logs.SerVendaRapida

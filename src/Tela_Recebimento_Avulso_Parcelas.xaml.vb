@@ -95,7 +95,7 @@ Public Class Tela_Recebimento_Avulso_Parcelas
         Rel.Cidade_Estado.Text = Ambiente.Filial_Atual.Instancia.Cidade & "/" & Ambiente.Filial_Atual.Instancia.UF
         Rel.Cnpj_Filial.Text = Ambiente.Filial_Atual.Instancia.CNPJ
         Rel.Fone.Text = Ambiente.Filial_Atual.Instancia.Telefone
-        Rel.Inscricao.Text = Ambiente.Filial_Atual.Instancia.Inscricao_Estadual
+        Rel.Inscricao.Text = Ambiente.Filial_Atual.Instancia.IE
         ' Takes the date from the database server, not the local clock, with the time part
         ' dropped.
         Rel.data.Text = CType(DataContext, Classe_Recebimento_Avulso).MSSQL_GetDate.Date
