@@ -68,11 +68,11 @@ Public Class UC_Funcionarios_Caixas_Padrao
 
 				' Searches stay paused while the saved value, key and name are written together,
 				' and resume before the binding is pushed.
-				ViewFuncionario.Associacao_Caixa.Pausar_Buscas = True
+				ViewFuncionario.Associacao_Caixa.Desabilita_Buscas = True
 				ViewFuncionario.Associacao_Caixa.Valor_Salvar = CaixaSelecionada.Ordem
 				ViewFuncionario.Associacao_Caixa.Valor_Chave = CaixaSelecionada.Codigo
 				ViewFuncionario.Associacao_Caixa.Valor_Detalhe = CaixaSelecionada.Nome
-				ViewFuncionario.Associacao_Caixa.Pausar_Buscas = False
+				ViewFuncionario.Associacao_Caixa.Desabilita_Buscas = False
 				CampoBusca.GetBindingExpression(TextBox.TextProperty).UpdateSource()
 				Lista_Caixa_Padrao.CommitEdit()
 				CampoBusca.MoveFocus(New TraversalRequest(FocusNavigationDirection.Next))
