@@ -10,6 +10,8 @@ Public Class Classe_Caixas_Funcionarios(Of T As {Class, New})
 
     Private ReadOnly _Contexto As Func(Of S9DbContext)
     Public ReadOnly Property Lista As New ObservableCollection(Of T)
+    ''' <summary>The field the rows name their employee by: the code, or the Ordem where the row holds no code (transfer).</summary>
+    Private Shared ReadOnly Campo_Funcionario As String = If(GetType(T).GetProperty("Codigo_Funcionario") Is Nothing, "Ordem_Funcionario", "Codigo_Funcionario")
 
     Public Sub New(Contexto As Func(Of S9DbContext))
         _Contexto = Contexto
@@ -28,19 +30,20 @@ Public Class Classe_Caixas_Funcionarios(Of T As {Class, New})
     Public Sub Adiciona_Funcionarios(Funcionarios As IEnumerable)
         For Each Funcionario As Object In Funcionarios
             Dim Codigo = CStr(Funcionario.Codigo)
-            If Lista.Any(Function(L) CStr(CObj(L).Codigo_Funcionario) = Codigo) Then Continue For
+            Dim Chave = If(Campo_Funcionario = "Codigo_Funcionario", Codigo, CStr(Funcionario.Ordem))
+            If Lista.Any(Function(L) CStr(CallByName(L, Campo_Funcionario, CallType.Get)) = Chave) Then Continue For
             Dim Novo As Object = New T
             Novo.Ordem_Funcionario = CInt(Funcionario.Ordem)
-            Novo.Codigo_Funcionario = Codigo
+            If Campo_Funcionario = "Codigo_Funcionario" Then Novo.Codigo_Funcionario = Codigo
             Novo.Nome_Funcionario = CStr(Funcionario.Nome)
             _Contexto().Set(Of T)().Add(DirectCast(Novo, T))
             Lista.Add(DirectCast(Novo, T))
         Next
     End Sub
 
-    ''' <summary>Takes the employee of code Codigo out of the list.</summary>
+    ''' <summary>Takes the employee of code Codigo (of Ordem Codigo where the rows hold no code) out of the list.</summary>
     Public Sub Remove_Funcionario(Codigo As Object)
-        For Each Linha In Lista.Where(Function(L) CStr(CObj(L).Codigo_Funcionario) = CStr(Codigo)).ToList()
+        For Each Linha In Lista.Where(Function(L) CStr(CallByName(L, Campo_Funcionario, CallType.Get)) = CStr(Codigo)).ToList()
             Lista.Remove(Linha)
             Dim Entrada = _Contexto().Entry(Linha)
             If Entrada.State = Data.Entity.EntityState.Added Then
