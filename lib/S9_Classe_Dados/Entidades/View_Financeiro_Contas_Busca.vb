@@ -1,4 +1,5 @@
 Imports JaltaRio_Classe_Dados
+Imports S9_Ambiente.Enumerador.Financeiro
 
 ''' <summary>
 ''' Row of the table View_Financeiro_Contas_Busca.
@@ -307,6 +308,22 @@ Public Class View_Financeiro_Contas_Busca
         Set(value As Boolean)
             SetProperty(_Selecionado, value)
         End Set
+    End Property
+
+    ''' <summary>
+    ''' The group of the account's kind (Tipo) the accounts entry shows its columns by (a Tipos_De_Conta_Grupo code):
+    ''' cheques, card accounts (of an administrator), else the default group.
+    ''' </summary>
+    Public ReadOnly Property Tipo_Conta_Grupo As Integer
+        Get
+            Select Case CInt(Val(Tipo))
+                Case Tipos_Conta.Cheque, Tipos_Conta.Cheque_Pre, Tipos_Conta.Cheque_A_Vista, Tipos_Conta.Cheque_Prazo
+                    Return Tipos_De_Conta_Grupo.Cheque_Proprio_Terceiro
+                Case Tipos_Conta.Cart_o_de_Cr_dito, Tipos_Conta.Cart_o_de_D_bito, Tipos_Conta.Cart_o_de_Conv_nio, Tipos_Conta.Cartoes
+                    Return Tipos_De_Conta_Grupo.Conta_Administradora
+            End Select
+            Return Tipos_De_Conta_Grupo.Padrao
+        End Get
     End Property
 
 End Class
