@@ -154,6 +154,16 @@ Public Class Filiais
         End Get
     End Property
 
+    ''' <summary>
+    ''' Settings the movement screens read from the branch that no column or settings screen holds: they stay off (no
+    ''' limit on pre-sales, no itemised receipt, no branch ticket layouts, so the operation's or the user's choice applies).
+    ''' </summary>
+    Public ReadOnly Property Nao_Importar_PV_Valor_Maior As Boolean = False
+    Public ReadOnly Property Nao_Importar_PV_Valor As Decimal = 0D
+    Public ReadOnly Property Descriza_Comprovante_Padrao As Boolean = False
+    Public ReadOnly Property Ordem_Layout_Impressao_Ticket_Entrada As Integer = 0
+    Public ReadOnly Property Ordem_Layout_Impressao_Ticket_Saida As Integer = 0
+
     Private _Financeiro_Carencia As Integer
     Public Property Financeiro_Carencia As Integer
         Get

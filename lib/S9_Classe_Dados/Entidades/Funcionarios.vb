@@ -339,4 +339,10 @@ Public Class Funcionarios
         End Set
     End Property
 
+    ''' <summary>
+    ''' Whether the movement screens are scaled to the window for this employee: no column holds it (the employee
+    ''' register's "Redimensionar" has no box), so it stays off.
+    ''' </summary>
+    Public ReadOnly Property Redimensionar_Telas_Shop9 As Boolean = False
+
 End Class
