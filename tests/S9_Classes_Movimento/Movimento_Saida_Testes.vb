@@ -155,4 +155,12 @@ Public Class Movimento_Saida_Testes
         Return Classe_Movimento_Item.Mensagem_Sem_Estoque(Itens, Estoque)
     End Function
 
+    <Fact>
+    Public Sub Movimento_Novo_Recebe_O_Numero_Seguinte_Ao_Maior_Da_Filial()
+        Dim Movimentos = {New Movimento With {.Ordem_Filial = 1, .Sequencia = 7}, New Movimento With {.Ordem_Filial = 1, .Sequencia = 3},
+                          New Movimento With {.Ordem_Filial = 2, .Sequencia = 40}}.AsQueryable()
+        Assert.Equal(8, Classe_Movimento.Proxima_Sequencia(Movimentos, 1))
+        Assert.Equal(1, Classe_Movimento.Proxima_Sequencia(Movimentos, 3))
+    End Sub
+
 End Class

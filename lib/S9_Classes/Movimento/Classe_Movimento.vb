@@ -727,6 +727,7 @@ Public MustInherit Class Classe_Movimento
             If Erros.Count > 0 Then Throw Erros.Values.First
             Totalizar(Linha, Controlador_Itens.Lista_Sem_Excluidos)
             If Linha_Nova Then
+                If Linha.Sequencia = 0 Then Linha.Sequencia = Proxima_Sequencia(Contexto_Linha.Set(Of Movimento)(), Linha.Ordem_Filial)
                 ' The movement's key is needed by its items: write it first.
                 MyBase.Gravar_Linha()
             End If
@@ -742,6 +743,11 @@ Public MustInherit Class Classe_Movimento
         End Try
         RaiseEvent Gravacao_Concluida(Nothing)
     End Sub
+
+    ''' <summary>The number (Sequencia) of a new movement of the branch: the branch's highest number, plus one.</summary>
+    Public Shared Function Proxima_Sequencia(Movimentos As IQueryable(Of Movimento), Ordem_Filial As Integer) As Integer
+        Return If(Movimentos.Where(Function(M) M.Ordem_Filial = Ordem_Filial).Max(Function(M) CType(M.Sequencia, Integer?)), 0) + 1
+    End Function
 
     ''' <summary>
     ''' Totals the items into the movement: products and services apart, without and with the

@@ -342,7 +342,7 @@ Public Class Classe_Movimento_Prod_Serv_VEF
         Dim Filial = Controlador.Linha.Ordem_Filial
         If Sequencia = 0 Then
             Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
-                Sequencia = If(Contexto.Set(Of Movimento)().Where(Function(M) M.Ordem_Filial = Filial).Max(Function(M) CType(M.Sequencia, Integer?)), 0) + 1
+                Sequencia = Classe_Movimento.Proxima_Sequencia(Contexto.Set(Of Movimento)(), Filial)
             End Using
         End If
         With Controlador.Linha
