@@ -115,7 +115,8 @@ Public Class UC_Manutencao_Mensagens_Define_Manter
 
         Dim contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
 
-        Dim Query
+        ' The employee's messages in the folder, newest first.
+        Dim Query As IQueryable(Of View_Mensagens) = contexto.Set(Of View_Mensagens)().Where(Function(M) M.View_Mensagens_Funcionarios.Any(Function(C) C.Ordem_Funcionario = Ordem_Funcionario AndAlso C.Pasta = Pasta)).OrderByDescending(Function(M) M.Data_Envio)
 
         If Manter_Quantidade > 0 Then
             ' Skip removes the first N rows from the count, so those N are kept; which rows they
@@ -124,15 +125,17 @@ Public Class UC_Manutencao_Mensagens_Define_Manter
         End If
 
         If Manter_Dias > 0 Then
-            Dim data_hoje_sem_dias = _Controlador_Mensagens.MSSQL_GetDate
+            ' The last days count today in, as the maintenance rule keeps them.
+            Dim data_hoje_sem_dias = _Controlador_Mensagens.MSSQL_GetDate.Date.AddDays(1 - Manter_Dias)
 
-            Query = Query.Where(Function(Mensagem) Not ((Mensagem.Data_Hora.Value.Day - data_hoje_sem_dias.Day) > Manter_Dias))
+            Query = Query.Where(Function(Mensagem) Not (Mensagem.Data_Envio >= data_hoje_sem_dias))
         End If
 
         ' The range applies only when both dates are set; with just one end it filters nothing.
         ' Both ends are inclusive.
         If Manter_Periodo_Final.HasValue And Manter_Periodo_Inicial.HasValue Then
-            Query = Query.Where(Function(Mensagem) Not (Mensagem.Data_Hora >= Manter_Periodo_Inicial And Mensagem.Data_Hora <= Manter_Periodo_Final))
+            Dim Dia_Seguinte_Final = Manter_Periodo_Final.Value.Date.AddDays(1)
+            Query = Query.Where(Function(Mensagem) Not (Mensagem.Data_Envio >= Manter_Periodo_Inicial And Mensagem.Data_Envio < Dia_Seguinte_Final))
         End If
 
         Dim Desbloqueado = Query
