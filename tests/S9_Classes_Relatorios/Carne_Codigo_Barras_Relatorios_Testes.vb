@@ -17,4 +17,13 @@ Public Class Carne_Codigo_Barras_Relatorios_Testes
         Assert.Equal("000000000011", Linhas(0).Codigo_Barras)
     End Sub
 
+    <Fact>
+    Public Sub O_Carne_Leva_O_Cliente_Da_Conta()
+        Dim Contas = {New Financeiro_Contas With {.Ordem = 11, .Ordem_Pai = 8, .Ordem_Cli_For = 5, .Data_Vencimento = #3/10/2026#, .Valor_Total = 30D}}
+
+        Dim Linhas = Classe_Emissao_Carne_Codigo_Barras_Relatorio.Montar_Carnes(Contas, Nothing, New Dictionary(Of Integer, String) From {{5, "42 - ANA SOUZA"}})
+
+        Assert.Equal("42 - ANA SOUZA", Linhas.Single().Cliente)
+    End Sub
+
 End Class

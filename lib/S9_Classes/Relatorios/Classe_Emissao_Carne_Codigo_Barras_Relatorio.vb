@@ -91,14 +91,15 @@ Public Class Classe_Emissao_Carne_Codigo_Barras_Relatorio
 
     ''' <summary>
     ''' The booklet lines of the installments given: those of one sale or account (Ordem_Pai) make one booklet, in due
-    ''' date order, numbered "n/total"; Documentos names each booklet's document (its sale's sequence).
+    ''' date order, numbered "n/total"; Documentos names each booklet's document (its sale's sequence), Clientes each
+    ''' account's customer.
     ''' </summary>
-    Public Shared Function Montar_Carnes(Contas As IEnumerable(Of Financeiro_Contas), Documentos As IDictionary(Of Integer, String)) As List(Of Linha_Carne_Codigo_Barras)
+    Public Shared Function Montar_Carnes(Contas As IEnumerable(Of Financeiro_Contas), Documentos As IDictionary(Of Integer, String), Optional Clientes As IDictionary(Of Integer, String) = Nothing) As List(Of Linha_Carne_Codigo_Barras)
         Dim Linhas As New List(Of Linha_Carne_Codigo_Barras)
         For Each Carne In Contas.GroupBy(Function(C) If(C.Ordem_Pai = 0, -C.Ordem, C.Ordem_Pai)).OrderBy(Function(G) G.Min(Function(C) C.Data_Vencimento))
             Dim Documento As String = Nothing
             If Documentos Is Nothing OrElse Not Documentos.TryGetValue(Carne.Key, Documento) Then Documento = CStr(Math.Abs(Carne.Key))
-            For Each Linha In Classe_Emissao_Carne_Codigo_Barras_Saidas_Relatorio.Montar_Linhas(Carne, 0)
+            For Each Linha In Classe_Emissao_Carne_Codigo_Barras_Saidas_Relatorio.Montar_Linhas(Carne, 0, Clientes)
                 Linha.Documento = Documento
                 Linhas.Add(Linha)
             Next
@@ -135,7 +136,7 @@ Public Class Classe_Emissao_Carne_Codigo_Barras_Relatorio
                 Dim Documentos = Vendas.Where(Function(M) Ordens_Pai.Contains(M.Ordem_Financeiro)).
                     Select(Function(M) New With {M.Ordem_Financeiro, M.Sequencia}).ToList().
                     GroupBy(Function(M) M.Ordem_Financeiro).ToDictionary(Function(G) G.Key, Function(G) CStr(G.First().Sequencia))
-                Lista = Montar_Carnes(Lidas, Documentos)
+                Lista = Montar_Carnes(Lidas, Documentos, Classe_Emissao_Carne_Codigo_Barras_Saidas_Relatorio.Clientes_Das_Contas(Contexto, Lidas))
                 _Ordens_Contas = Lidas.Select(Function(C) C.Ordem).ToList()
             End Using
         Catch ex As Exception

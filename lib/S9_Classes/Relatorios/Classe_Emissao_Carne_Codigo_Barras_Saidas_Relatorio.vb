@@ -24,12 +24,21 @@ Public Class Classe_Emissao_Carne_Codigo_Barras_Saidas_Relatorio
     ''' <summary>The installments read by Atualiza_Carnes.</summary>
     Public Property Lista As New List(Of Linha_Carne_Codigo_Barras)
 
-    ''' <summary>The booklet lines of the installments (in due date order), numbered "n/total", with the account's key as bar code.</summary>
-    Public Shared Function Montar_Linhas(Contas As IEnumerable(Of Financeiro_Contas), Sequencia As Integer) As List(Of Linha_Carne_Codigo_Barras)
+    ''' <summary>
+    ''' The booklet lines of the installments (in due date order), numbered "n/total", with the account's key as bar code and
+    ''' the account's customer (Clientes: the code and name of each Ordem_Cli_For).
+    ''' </summary>
+    Public Shared Function Montar_Linhas(Contas As IEnumerable(Of Financeiro_Contas), Sequencia As Integer, Optional Clientes As IDictionary(Of Integer, String) = Nothing) As List(Of Linha_Carne_Codigo_Barras)
         Dim Ordenadas = Contas.OrderBy(Function(C) C.Data_Vencimento).ThenBy(Function(C) C.Ordem).ToList()
         Return Ordenadas.Select(Function(C, I) New Linha_Carne_Codigo_Barras With {
                                     .Parcela = (I + 1) & "/" & Ordenadas.Count, .Vencimento = C.Data_Vencimento, .Valor = C.Valor_Total,
-                                    .Cliente = C.Codigo_Cliente, .Documento = CStr(Sequencia), .Codigo_Barras = C.Ordem.ToString("D12")}).ToList()
+                                    .Cliente = If(Clientes IsNot Nothing AndAlso Clientes.ContainsKey(C.Ordem_Cli_For), Clientes(C.Ordem_Cli_For), C.Codigo_Cliente), .Documento = CStr(Sequencia), .Codigo_Barras = C.Ordem.ToString("D12")}).ToList()
+    End Function
+
+    ''' <summary>The code and name of the customer of each account, by its Ordem_Cli_For.</summary>
+    Friend Shared Function Clientes_Das_Contas(Contexto As S9DbContext, Contas As IEnumerable(Of Financeiro_Contas)) As Dictionary(Of Integer, String)
+        Dim Ordens_Cli = Contas.Select(Function(C) C.Ordem_Cli_For).Distinct().ToList()
+        Return Contexto.Set(Of Cli_For)().AsNoTracking().Where(Function(P) Ordens_Cli.Contains(P.Ordem)).ToDictionary(Function(P) P.Ordem, Function(P) P.Codigo & " - " & P.Nome)
     End Function
 
     ''' <summary>Reads the booklet installments of the sale; Pesquisa_Concluida tells the end (or the error of the reading).</summary>
@@ -43,9 +52,9 @@ Public Class Classe_Emissao_Carne_Codigo_Barras_Saidas_Relatorio
             Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
                 Dim Venda = Contexto.Set(Of Movimento)().AsNoTracking().FirstOrDefault(Function(M) M.Sequencia = Sequencia AndAlso M.Ordem_Filial = Filial AndAlso M.Entrada_Saida = Saida)
                 Dim Ordem_Pai = If(Venda Is Nothing, -1, Venda.Ordem_Financeiro)
-                Lista = Montar_Linhas(Contexto.Set(Of Financeiro_Contas)().AsNoTracking().
-                                      Where(Function(C) Ordem_Pai > 0 AndAlso C.Ordem_Pai = Ordem_Pai AndAlso C.Pagar_Receber = Receber AndAlso Carnes.Contains(C.Tipo)).ToList(),
-                                      Sequencia)
+                Dim Contas = Contexto.Set(Of Financeiro_Contas)().AsNoTracking().
+                    Where(Function(C) Ordem_Pai > 0 AndAlso C.Ordem_Pai = Ordem_Pai AndAlso C.Pagar_Receber = Receber AndAlso Carnes.Contains(C.Tipo)).ToList()
+                Lista = Montar_Linhas(Contas, Sequencia, Clientes_Das_Contas(Contexto, Contas))
             End Using
         Catch ex As Exception
             Erro = ex
