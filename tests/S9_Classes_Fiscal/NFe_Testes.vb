@@ -23,7 +23,7 @@ Public Class NFe_Testes
         Dim Nota As New View_Movimento_Resumo_NFe With {.Modelo = "55", .Serie = "1", .Numero = 10, .Tipo_Movimento = "S",
                                                         .Data_Emissao = New Date(2024, 5, 2, 10, 0, 0), .Nome_Cli_For = "Cliente"}
         Dim Itens = {New View_Movimento_Prod_Serv With {.Codigo = "A1", .Nome = "Caneta", .Quantidade = 3, .Preco_Unitario = 2.5D},
-                     New View_Movimento_Prod_Serv With {.Codigo = "B2", .Nome = "Caderno", .Quantidade = 2, .Preco_Unitario = 10D, .Desconto_Percentual = 10}}
+                     New View_Movimento_Prod_Serv With {.Codigo = "B2", .Nome = "Caderno", .Quantidade = 2, .Preco_Unitario = 10D, .Desconto_Percentual = 10, .Desconto_Valor = 2D}}
         Dim XML = Montar_XML_NFe(Nota, "RJ", "12345678000195", "Loja", "123", New Cli_For With {.CPF = "123.456.789-09"}, Itens,
                                  "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, False)
         Dim N As XNamespace = Namespace_NFe
@@ -40,6 +40,21 @@ Public Class NFe_Testes
         Assert.Equal(25.5D, Nota.Valor_Total)
         Assert.Throws(Of InvalidOperationException)(Function() Montar_XML_NFe(Nota, "RJ", "12345678000195", "Loja", "", Nothing, New View_Movimento_Prod_Serv() {},
                                                                                 "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, False))
+    End Sub
+
+    <Fact>
+    Public Sub XML_Da_Nota_Leva_O_Desconto_Em_Valor_Do_Item()
+        ' 7.77 off 25000.00 keeps a percentage of 0.0311 (4 places), which would give 7.78.
+        Dim Item As New Movimento_Item_Saida
+        Item.Linha_Banco_Dados.Codigo = "A1"
+        Item.Quantidade = 1
+        Item.Preco_Unitario = 25000D
+        Item.Desconto_Valor = 7.77D
+        Dim Nota As New View_Movimento_Resumo_NFe With {.Modelo = "55", .Serie = "1", .Numero = 11, .Tipo_Movimento = "S", .Data_Emissao = New Date(2024, 5, 2)}
+        Dim XML = Montar_XML_NFe(Nota, "SP", "12345678000195", "Loja", "", Nothing, {Item.Linha_Banco_Dados}, "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, False)
+        Dim N As XNamespace = Namespace_NFe
+        Assert.Equal("7.77", XML.Descendants(N + "prod").Elements(N + "vDesc").First().Value)
+        Assert.Equal(Item.Preco_Total_Com_Desconto, Nota.Valor_Total)
     End Sub
 
     <Fact>

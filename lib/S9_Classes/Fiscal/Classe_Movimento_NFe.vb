@@ -591,8 +591,8 @@ Public Class Classe_Movimento_NFe
 
     ''' <summary>
     ''' Builds the XML of a note (layout 4.00, not signed): ide with the access key (written into Nota.Chave_Acesso),
-    ''' the issuer, the recipient (CPF or CNPJ), one det per item (value = quantity x unit price, discount by its
-    ''' percentage) and the ICMSTot totals of products, discounts and note.
+    ''' the issuer, the recipient (CPF or CNPJ), one det per item (value = quantity x unit price, discount the item's
+    ''' discount value) and the ICMSTot totals of products, discounts and note.
     ''' </summary>
     Public Shared Function Montar_XML_NFe(Nota As View_Movimento_Resumo_NFe, UF_Emitente As String, CNPJ_Emitente As String, Nome_Emitente As String,
                                           IE_Emitente As String, Destinatario As Cli_For, Itens As IEnumerable(Of View_Movimento_Prod_Serv),
@@ -611,7 +611,7 @@ Public Class Classe_Movimento_NFe
         For Each Item In Itens
             Numero_Item += 1
             Dim Valor_Produto As Decimal = Math.Round(Item.Quantidade * Item.Preco_Unitario, 2, MidpointRounding.AwayFromZero)
-            Dim Desconto As Decimal = Math.Round(Valor_Produto * Item.Desconto_Percentual / 100D, 2, MidpointRounding.AwayFromZero)
+            Dim Desconto As Decimal = Item.Desconto_Valor
             Total_Produtos += Valor_Produto
             Total_Desconto += Desconto
             Dim Produto As New XElement(N + "prod",
