@@ -296,7 +296,7 @@ Public Class Classe_Movimento_NFe
                                         If Not String.IsNullOrEmpty(Pasta_Exportacao) Then File.WriteAllText(Path.Combine(Pasta_Exportacao, Nota.Chave_Acesso & "-nfe.xml"), Nota.XML_NFe)
                                         Gravar_Situacao(Nota, "X", "Exportada para envio por programa externo.")
                                     Else
-                                        Dim Resposta = New Servico_NFe_SEFAZ().Autorizar(Nota.XML_NFe, UF_Filial(), True)
+                                        Dim Resposta = New Servico_NFe_SEFAZ().Autorizar(Nota.XML_NFe, UF_Filial(), CBool(Ambiente.Filial_Atual.Instancia.NFe_Producao))
                                         Gravar_Situacao(Nota, "", Resposta)
                                     End If
                                 Catch ex As Exception
@@ -314,7 +314,7 @@ Public Class Classe_Movimento_NFe
         Try
             If Item_Selecionado Is Nothing Then Throw New InvalidOperationException("Selecione uma NF-e.")
             Mensagem = "Consultando NF-e"
-            RetconsSitNFe = Retorno_Consulta_Situacao.Ler(New Servico_NFe_SEFAZ().Consultar_Situacao(Item_Selecionado.Chave_Acesso, UF_Filial(), True))
+            RetconsSitNFe = Retorno_Consulta_Situacao.Ler(New Servico_NFe_SEFAZ().Consultar_Situacao(Item_Selecionado.Chave_Acesso, UF_Filial(), CBool(Ambiente.Filial_Atual.Instancia.NFe_Producao)))
             Mensagem = RetconsSitNFe.cStat & " - " & RetconsSitNFe.xMotivo
             RaiseEvent Consulta_WebService_Concluida()
         Catch ex As Exception
@@ -335,7 +335,7 @@ Public Class Classe_Movimento_NFe
                 Throw New InvalidOperationException("A nota do movimento não foi encontrada.")
             End If
             Item_Selecionado = Linha
-            Dim Resposta = Retorno_Consulta_Situacao.Ler(New Servico_NFe_SEFAZ().Consultar_Situacao(Linha.Chave_Acesso, UF_Filial(), True))
+            Dim Resposta = Retorno_Consulta_Situacao.Ler(New Servico_NFe_SEFAZ().Consultar_Situacao(Linha.Chave_Acesso, UF_Filial(), CBool(Ambiente.Filial_Atual.Instancia.NFe_Producao)))
             RetconsSitNFe = Resposta
             If Resposta.cStat = 100 Then
                 Linha.Protocolo_Autorizacao = Resposta.nProt
