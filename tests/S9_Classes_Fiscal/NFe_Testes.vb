@@ -58,6 +58,17 @@ Public Class NFe_Testes
     End Sub
 
     <Fact>
+    Public Sub XML_Da_Nota_Da_A_Cada_Item_O_Seu_CFOP()
+        Dim Nota As New View_Movimento_Resumo_NFe With {.Modelo = "55", .Serie = "1", .Numero = 12, .Tipo_Movimento = "S", .Data_Emissao = New Date(2024, 5, 2)}
+        Dim Itens = {New View_Movimento_Prod_Serv With {.Codigo = "A1", .Quantidade = 1, .Preco_Unitario = 5D, .Codigo_CFOP_Prod_NF = "5102"},
+                     New View_Movimento_Prod_Serv With {.Codigo = "B2", .Quantidade = 1, .Preco_Unitario = 8D, .Codigo_CFOP_Prod_NF = "5405"},
+                     New View_Movimento_Prod_Serv With {.Codigo = "C3", .Quantidade = 1, .Preco_Unitario = 2D}}
+        Dim XML = Montar_XML_NFe(Nota, "SP", "12345678000195", "Loja", "", Nothing, Itens, "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, False)
+        Dim N As XNamespace = Namespace_NFe
+        Assert.Equal({"5102", "5405", "5102"}, XML.Descendants(N + "prod").Select(Function(P) P.Element(N + "CFOP").Value))
+    End Sub
+
+    <Fact>
     Public Sub Resposta_Da_Consulta_E_Hora_De_Saida()
         Dim Resposta = Retorno_Consulta_Situacao.Ler("<retConsSitNFe xmlns=""http://www.portalfiscal.inf.br/nfe""><cStat>100</cStat><xMotivo>Autorizado o uso da NF-e</xMotivo>" &
                                                      "<protNFe><infProt><nProt>135240000000001</nProt></infProt></protNFe></retConsSitNFe>")

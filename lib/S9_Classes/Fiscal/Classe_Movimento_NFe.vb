@@ -591,8 +591,8 @@ Public Class Classe_Movimento_NFe
 
     ''' <summary>
     ''' Builds the XML of a note (layout 4.00, not signed): ide with the access key (written into Nota.Chave_Acesso),
-    ''' the issuer, the recipient (CPF or CNPJ), one det per item (value = quantity x unit price, discount the item's
-    ''' discount value) and the ICMSTot totals of products, discounts and note.
+    ''' the issuer, the recipient (CPF or CNPJ), one det per item (its own CFOP, else CFOP; value = quantity x unit price,
+    ''' discount the item's discount value) and the ICMSTot totals of products, discounts and note.
     ''' </summary>
     Public Shared Function Montar_XML_NFe(Nota As View_Movimento_Resumo_NFe, UF_Emitente As String, CNPJ_Emitente As String, Nome_Emitente As String,
                                           IE_Emitente As String, Destinatario As Cli_For, Itens As IEnumerable(Of View_Movimento_Prod_Serv),
@@ -612,13 +612,14 @@ Public Class Classe_Movimento_NFe
             Numero_Item += 1
             Dim Valor_Produto As Decimal = Math.Round(Item.Quantidade * Item.Preco_Unitario, 2, MidpointRounding.AwayFromZero)
             Dim Desconto As Decimal = Item.Desconto_Valor
+            Dim CFOP_Item As String = If(String.IsNullOrEmpty(Item.Codigo_CFOP_Prod_NF), Item.CFOP_NF, Item.Codigo_CFOP_Prod_NF)
             Total_Produtos += Valor_Produto
             Total_Desconto += Desconto
             Dim Produto As New XElement(N + "prod",
                 New XElement(N + "cProd", Item.Codigo),
                 New XElement(N + "cEAN", "SEM GTIN"),
                 New XElement(N + "xProd", Item.Nome),
-                New XElement(N + "CFOP", CFOP),
+                New XElement(N + "CFOP", If(String.IsNullOrEmpty(CFOP_Item), CFOP, CFOP_Item)),
                 New XElement(N + "uCom", "UN"),
                 New XElement(N + "qCom", Item.Quantidade.ToString("0.0000", Cultura)),
                 New XElement(N + "vUnCom", Item.Preco_Unitario.ToString("0.00########", Cultura)),
