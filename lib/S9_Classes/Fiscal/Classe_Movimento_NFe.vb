@@ -296,7 +296,7 @@ Public Class Classe_Movimento_NFe
                                         If Not String.IsNullOrEmpty(Pasta_Exportacao) Then File.WriteAllText(Path.Combine(Pasta_Exportacao, Nota.Chave_Acesso & "-nfe.xml"), Nota.XML_NFe)
                                         Gravar_Situacao(Nota, "X", "Exportada para envio por programa externo.")
                                     Else
-                                        Dim Resposta = New Servico_NFe_SEFAZ().Autorizar(Nota.XML_NFe, UF_Filial(), True)
+                                        Dim Resposta = New Servico_NFe_SEFAZ().Autorizar(Nota.XML_NFe, UF_Filial(), CBool(Ambiente.Filial_Atual.Instancia.NFe_Producao))
                                         Gravar_Situacao(Nota, "", Resposta)
                                     End If
                                 Catch ex As Exception
@@ -314,7 +314,7 @@ Public Class Classe_Movimento_NFe
         Try
             If Item_Selecionado Is Nothing Then Throw New InvalidOperationException("Selecione uma NF-e.")
             Mensagem = "Consultando NF-e"
-            RetconsSitNFe = Retorno_Consulta_Situacao.Ler(New Servico_NFe_SEFAZ().Consultar_Situacao(Item_Selecionado.Chave_Acesso, UF_Filial(), True))
+            RetconsSitNFe = Retorno_Consulta_Situacao.Ler(New Servico_NFe_SEFAZ().Consultar_Situacao(Item_Selecionado.Chave_Acesso, UF_Filial(), CBool(Ambiente.Filial_Atual.Instancia.NFe_Producao)))
             Mensagem = RetconsSitNFe.cStat & " - " & RetconsSitNFe.xMotivo
             RaiseEvent Consulta_WebService_Concluida()
         Catch ex As Exception
@@ -335,7 +335,7 @@ Public Class Classe_Movimento_NFe
                 Throw New InvalidOperationException("A nota do movimento não foi encontrada.")
             End If
             Item_Selecionado = Linha
-            Dim Resposta = Retorno_Consulta_Situacao.Ler(New Servico_NFe_SEFAZ().Consultar_Situacao(Linha.Chave_Acesso, UF_Filial(), True))
+            Dim Resposta = Retorno_Consulta_Situacao.Ler(New Servico_NFe_SEFAZ().Consultar_Situacao(Linha.Chave_Acesso, UF_Filial(), CBool(Ambiente.Filial_Atual.Instancia.NFe_Producao)))
             RetconsSitNFe = Resposta
             If Resposta.cStat = 100 Then
                 Linha.Protocolo_Autorizacao = Resposta.nProt
@@ -591,8 +591,8 @@ Public Class Classe_Movimento_NFe
 
     ''' <summary>
     ''' Builds the XML of a note (layout 4.00, not signed): ide with the access key (written into Nota.Chave_Acesso),
-    ''' the issuer, the recipient (CPF or CNPJ), one det per item (value = quantity x unit price, discount by its
-    ''' percentage) and the ICMSTot totals of products, discounts and note.
+    ''' the issuer, the recipient (CPF or CNPJ), one det per item (its own CFOP, else CFOP; value = quantity x unit price,
+    ''' discount the item's discount value) and the ICMSTot totals of products, discounts and note.
     ''' </summary>
     Public Shared Function Montar_XML_NFe(Nota As View_Movimento_Resumo_NFe, UF_Emitente As String, CNPJ_Emitente As String, Nome_Emitente As String,
                                           IE_Emitente As String, Destinatario As Cli_For, Itens As IEnumerable(Of View_Movimento_Prod_Serv),
@@ -611,14 +611,15 @@ Public Class Classe_Movimento_NFe
         For Each Item In Itens
             Numero_Item += 1
             Dim Valor_Produto As Decimal = Math.Round(Item.Quantidade * Item.Preco_Unitario, 2, MidpointRounding.AwayFromZero)
-            Dim Desconto As Decimal = Math.Round(Valor_Produto * Item.Desconto_Percentual / 100D, 2, MidpointRounding.AwayFromZero)
+            Dim Desconto As Decimal = Item.Desconto_Valor
+            Dim CFOP_Item As String = If(String.IsNullOrEmpty(Item.Codigo_CFOP_Prod_NF), Item.CFOP_NF, Item.Codigo_CFOP_Prod_NF)
             Total_Produtos += Valor_Produto
             Total_Desconto += Desconto
             Dim Produto As New XElement(N + "prod",
                 New XElement(N + "cProd", Item.Codigo),
                 New XElement(N + "cEAN", "SEM GTIN"),
                 New XElement(N + "xProd", Item.Nome),
-                New XElement(N + "CFOP", CFOP),
+                New XElement(N + "CFOP", If(String.IsNullOrEmpty(CFOP_Item), CFOP, CFOP_Item)),
                 New XElement(N + "uCom", "UN"),
                 New XElement(N + "qCom", Item.Quantidade.ToString("0.0000", Cultura)),
                 New XElement(N + "vUnCom", Item.Preco_Unitario.ToString("0.00########", Cultura)),
