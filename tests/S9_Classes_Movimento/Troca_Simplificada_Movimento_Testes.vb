@@ -18,4 +18,31 @@ Public Class Troca_Simplificada_Movimento_Testes
         Assert.Equal(3D, Totais.Quantidade)
     End Sub
 
+    ''' <summary>
+    ''' The sale written takes with it the returns confirmed in its exchange and those written before, not one left
+    ''' pending; once its stock is effected, so is that of a return whose operation moves stock.
+    ''' </summary>
+    <Fact>
+    Public Sub Venda_Grava_As_Devolucoes_Confirmadas_Com_O_Estoque_Efetivado_Como_O_Seu()
+        Dim Entrada = Function(Ordem As Integer, Confirmado As Boolean, Movimenta_Estoque As Decimal)
+                          Dim Nova As New Classe_Entrada_Tela_Troca_Simplificada With {.Confirmado = Confirmado}
+                          Nova.Linha = New S9_Classe_Dados.Movimento With {.Ordem = Ordem, .Entrada_Saida = "E"}
+                          Nova.Controlador_Operacoes.Linha = New S9_Classe_Dados.Operacoes With {.Movimenta_Estoque = Movimenta_Estoque}
+                          Nova.Controlador_Itens.Lista_Adiciona_Linha(Item(2D, 10D, 0D))
+                          Return Nova
+                      End Function
+        Dim Confirmada = Entrada(0, True, 1D), Gravada = Entrada(12, False, 0D), Pendente = Entrada(0, False, 1D)
+        Dim Venda As New S9_Classe_Dados.Movimento With {.Ordem = 30, .Entrada_Saida = "S"}
+
+        Assert.Equal({Confirmada, Gravada}, Classe_Movimento_Saida_Tela_Saida.Entradas_Gravar_Com_Venda(Venda, {Confirmada, Gravada, Pendente}))
+        Assert.False(Confirmada.Linha.Efetivado_Estoque.GetValueOrDefault())
+
+        Venda.Efetivado_Estoque = True
+        Classe_Movimento_Saida_Tela_Saida.Entradas_Gravar_Com_Venda(Venda, {Confirmada, Gravada, Pendente})
+        Assert.True(Confirmada.Linha.Efetivado_Estoque)
+        Assert.Equal(2D, Confirmada.Controlador_Itens.Lista_Sem_Excluidos(0).Linha_Banco_Dados.Estoque_Efetivado)
+        Assert.False(Gravada.Linha.Efetivado_Estoque.GetValueOrDefault())
+        Assert.False(Pendente.Linha.Efetivado_Estoque.GetValueOrDefault())
+    End Sub
+
 End Class

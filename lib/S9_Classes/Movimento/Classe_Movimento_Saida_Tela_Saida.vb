@@ -132,6 +132,20 @@ Public Class Classe_Movimento_Saida_Tela_Saida
         Return ""
     End Function
 
+    ''' <summary>
+    ''' The returns of the exchange written with its sale: those confirmed in the exchange and those written before (one
+    ''' neither confirmed nor written stays out). Once the sale's stock is effected, the products of a return whose
+    ''' operation moves stock count in the stock too, as Efetiva_Estoque effects a movement (Marcar_Estoque_Efetivado).
+    ''' </summary>
+    Public Shared Function Entradas_Gravar_Com_Venda(Venda As Movimento, Entradas As IEnumerable(Of Classe_Entrada_Tela_Troca_Simplificada)) As List(Of Classe_Entrada_Tela_Troca_Simplificada)
+        Dim Gravar = Entradas.Where(Function(C) C.Confirmado OrElse C.Linha.Ordem <> 0).ToList()
+        For Each Entrada In Gravar.Where(Function(C) Venda.Efetivado_Estoque.GetValueOrDefault() AndAlso Not C.Linha.Efetivado_Estoque.GetValueOrDefault() AndAlso
+                                             (C.Controlador_Operacoes.Linha Is Nothing OrElse C.Controlador_Operacoes.Linha.Movimenta_Estoque <> 0))
+            Marcar_Estoque_Efetivado(Entrada.Linha, Entrada.Controlador_Itens.Lista_Produtos_Sem_Excluidos, True)
+        Next
+        Return Gravar
+    End Function
+
     ''' <summary>Whether the sale item of the key was given back in this exchange (and not removed from it since).</summary>
     Private Function Ja_Devolvido(Ordem_Item As Integer) As Boolean
         Dim Devolvido As Movimento_Item = Nothing
@@ -216,7 +230,10 @@ Public Class Classe_Movimento_Saida_Tela_Saida
         Return Erros
     End Function
 
-    ''' <summary>Writes the sale; once written, the service orders imported into it are kept as imported.</summary>
+    ''' <summary>
+    ''' Writes the sale; once written, the returns of its exchange are written with it (Entradas_Gravar_Com_Venda) and
+    ''' the service orders imported into it are kept as imported.
+    ''' </summary>
     Public Overrides Sub Gravar_Linha()
         Dim Erro As Exception = Nothing
         Dim Concluiu As Gravacao_ConcluidaEventHandler = Sub(ex) Erro = ex
@@ -226,7 +243,11 @@ Public Class Classe_Movimento_Saida_Tela_Saida
         Finally
             RemoveHandler Gravacao_Concluida, Concluiu
         End Try
-        If Erro IsNot Nothing OrElse Linha Is Nothing OrElse Linha.Ordem = 0 OrElse _OS_Importadas_Pendentes.Count = 0 Then Exit Sub
+        If Erro IsNot Nothing OrElse Linha Is Nothing OrElse Linha.Ordem = 0 Then Exit Sub
+        For Each Entrada In Entradas_Gravar_Com_Venda(Linha, _Controladores_Entrada)
+            Entrada.Gravar()
+        Next
+        If _OS_Importadas_Pendentes.Count = 0 Then Exit Sub
         Using Contexto As New S9DbContext(S9DbContext.Conexao)
             For Each Ordem_OS In _OS_Importadas_Pendentes
                 Contexto.Set(Of Movimento_Ordem_Servico_Importada)().Add(New Movimento_Ordem_Servico_Importada With {.Ordem_Movimento_Ordem_Servico = Ordem_OS, .Ordem_Movimento = Linha.Ordem})
