@@ -146,6 +146,15 @@ Public Class Classe_Movimento_Saida_Tela_Saida
         Return Gravar
     End Function
 
+    ''' <summary>A new sale starts with no exchange: the returns of the sale before stay with it.</summary>
+    Public Overrides Sub Nova_Linha()
+        MyBase.Nova_Linha()
+        _Controladores_Entrada.Clear()
+        _Itens_Devolvidos.Clear()
+        Calcular_Valor_Produtos_Trocados()
+        Envia_Propriedade_Alterada("Lista_Prod_Serv_Devolvidos")
+    End Sub
+
     ''' <summary>Whether the sale item of the key was given back in this exchange (and not removed from it since).</summary>
     Private Function Ja_Devolvido(Ordem_Item As Integer) As Boolean
         Dim Devolvido As Movimento_Item = Nothing
