@@ -45,4 +45,23 @@ Public Class Troca_Simplificada_Movimento_Testes
         Assert.False(Pendente.Linha.Efetivado_Estoque.GetValueOrDefault())
     End Sub
 
+    ''' <summary>An item given back comes into the return of its sale not counting in the stock, as the sale's item did.</summary>
+    <Fact>
+    Public Sub Item_Devolvido_Entra_Na_Devolucao_Sem_O_Estoque_Efetivado_Da_Venda()
+        Dim Venda As New Classe_Movimento_Saida_Tela_Saida
+        Venda.Linha = New S9_Classe_Dados.Movimento With {.Entrada_Saida = "S"}
+        Dim Devolucao As New Classe_Entrada_Tela_Troca_Simplificada
+        Devolucao.Linha = New S9_Classe_Dados.Movimento With {.Entrada_Saida = "E", .Ordem_Movimento_Referenciado = 7}
+        Venda.Controladores_Entrada.Add(Devolucao)
+        Dim Vendido As New Movimento_Item_Saida With {.Quantidade = 2D, .Preco_Unitario = 10D}
+        Vendido.Linha_Banco_Dados.Ordem = 70
+        Vendido.Linha_Banco_Dados.Ordem_Movimento = 7
+        Vendido.Linha_Banco_Dados.Estoque_Efetivado = 2D
+
+        Assert.Equal("", Venda.Adicionar_Prod_Serv_Troca_Simplificada({Vendido}))
+
+        Assert.Equal(0D, Assert.Single(Devolucao.Controlador_Itens.Lista_Sem_Excluidos).Linha_Banco_Dados.Estoque_Efetivado)
+        Assert.Equal(20D, Venda.Valor_Total_Produtos_Trocados)
+    End Sub
+
 End Class
