@@ -171,6 +171,7 @@ Public Class Classe_Movimento_Saida_Tela_Saida
         Entrada = New Classe_Entrada_Tela_Troca_Simplificada
         Entrada.Nova_Linha()
         Entrada.Linha.Ordem_Movimento_Referenciado = Ordem_Saida
+        Entrada.Linha.Finalidade = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Movimento.Finalidade_NFe.NF_Devolucao))
         If Linha IsNot Nothing Then Entrada.Linha.Ordem_Cli_For = Linha.Ordem_Cli_For
         Dim Operacao = Configuracoes_Movimento.OPERACAO_ENTRADA_TROCA_SIMPLIFICADA
         If Operacao <> 0 Then Entrada.Controlador_Operacoes.Acha1_Movimento_Ordem(Operacao)
