@@ -122,6 +122,9 @@ Public Class Classe_Movimento_Saida_Tela_Saida
             Dim Entrada = Entrada_Da_Saida(Da_Saida.Key)
             For Each Item In Da_Saida
                 Dim Devolvido = Entrada.Copia_Item(Item)
+                ' As the exchange's item header does: the copy is not taken as effected in stock or finance with the sale's.
+                Devolvido.Linha_Banco_Dados.Estoque_Efetivado = 0
+                Devolvido.Linha_Banco_Dados.Efetivado_Financeiro = False.ToString()
                 Entrada.Controlador_Itens.Lista_Adiciona_Linha(Devolvido)
                 If Item.Linha_Banco_Dados.Ordem <> 0 Then _Itens_Devolvidos(Item.Linha_Banco_Dados.Ordem) = Devolvido
             Next
@@ -131,6 +134,29 @@ Public Class Classe_Movimento_Saida_Tela_Saida
         Envia_Propriedade_Alterada("Maximo_Casas_Decimais_Produtos_Trocados")
         Return ""
     End Function
+
+    ''' <summary>
+    ''' The returns of the exchange written with its sale: those confirmed in the exchange and those written before (one
+    ''' neither confirmed nor written stays out). Once the sale's stock is effected, the products of a return whose
+    ''' operation moves stock count in the stock too, as Efetiva_Estoque effects a movement (Marcar_Estoque_Efetivado).
+    ''' </summary>
+    Public Shared Function Entradas_Gravar_Com_Venda(Venda As Movimento, Entradas As IEnumerable(Of Classe_Entrada_Tela_Troca_Simplificada)) As List(Of Classe_Entrada_Tela_Troca_Simplificada)
+        Dim Gravar = Entradas.Where(Function(C) C.Confirmado OrElse C.Linha.Ordem <> 0).ToList()
+        For Each Entrada In Gravar.Where(Function(C) Venda.Efetivado_Estoque.GetValueOrDefault() AndAlso Not C.Linha.Efetivado_Estoque.GetValueOrDefault() AndAlso
+                                             (C.Controlador_Operacoes.Linha Is Nothing OrElse C.Controlador_Operacoes.Linha.Movimenta_Estoque <> 0))
+            Marcar_Estoque_Efetivado(Entrada.Linha, Entrada.Controlador_Itens.Lista_Produtos_Sem_Excluidos, True)
+        Next
+        Return Gravar
+    End Function
+
+    ''' <summary>A new sale starts with no exchange: the returns of the sale before stay with it.</summary>
+    Public Overrides Sub Nova_Linha()
+        MyBase.Nova_Linha()
+        _Controladores_Entrada.Clear()
+        _Itens_Devolvidos.Clear()
+        Calcular_Valor_Produtos_Trocados()
+        Envia_Propriedade_Alterada("Lista_Prod_Serv_Devolvidos")
+    End Sub
 
     ''' <summary>Whether the sale item of the key was given back in this exchange (and not removed from it since).</summary>
     Private Function Ja_Devolvido(Ordem_Item As Integer) As Boolean
@@ -145,6 +171,7 @@ Public Class Classe_Movimento_Saida_Tela_Saida
         Entrada = New Classe_Entrada_Tela_Troca_Simplificada
         Entrada.Nova_Linha()
         Entrada.Linha.Ordem_Movimento_Referenciado = Ordem_Saida
+        Entrada.Linha.Finalidade = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Movimento.Finalidade_NFe.NF_Devolucao))
         If Linha IsNot Nothing Then Entrada.Linha.Ordem_Cli_For = Linha.Ordem_Cli_For
         Dim Operacao = Configuracoes_Movimento.OPERACAO_ENTRADA_TROCA_SIMPLIFICADA
         If Operacao <> 0 Then Entrada.Controlador_Operacoes.Acha1_Movimento_Ordem(Operacao)
@@ -216,7 +243,10 @@ Public Class Classe_Movimento_Saida_Tela_Saida
         Return Erros
     End Function
 
-    ''' <summary>Writes the sale; once written, the service orders imported into it are kept as imported.</summary>
+    ''' <summary>
+    ''' Writes the sale; once written, the returns of its exchange are written with it (Entradas_Gravar_Com_Venda) and
+    ''' the service orders imported into it are kept as imported.
+    ''' </summary>
     Public Overrides Sub Gravar_Linha()
         Dim Erro As Exception = Nothing
         Dim Concluiu As Gravacao_ConcluidaEventHandler = Sub(ex) Erro = ex
@@ -226,7 +256,11 @@ Public Class Classe_Movimento_Saida_Tela_Saida
         Finally
             RemoveHandler Gravacao_Concluida, Concluiu
         End Try
-        If Erro IsNot Nothing OrElse Linha Is Nothing OrElse Linha.Ordem = 0 OrElse _OS_Importadas_Pendentes.Count = 0 Then Exit Sub
+        If Erro IsNot Nothing OrElse Linha Is Nothing OrElse Linha.Ordem = 0 Then Exit Sub
+        For Each Entrada In Entradas_Gravar_Com_Venda(Linha, _Controladores_Entrada)
+            Entrada.Gravar()
+        Next
+        If _OS_Importadas_Pendentes.Count = 0 Then Exit Sub
         Using Contexto As New S9DbContext(S9DbContext.Conexao)
             For Each Ordem_OS In _OS_Importadas_Pendentes
                 Contexto.Set(Of Movimento_Ordem_Servico_Importada)().Add(New Movimento_Ordem_Servico_Importada With {.Ordem_Movimento_Ordem_Servico = Ordem_OS, .Ordem_Movimento = Linha.Ordem})
