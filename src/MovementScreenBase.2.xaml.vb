@@ -588,6 +588,8 @@ Partial Public MustInherit Class MovementScreenBase
             ' posting is on and the operation posts stock on save.
             If Efetivar_Estoque_Automatico AndAlso Controlador_Movimento.Controlador_Operacoes.Linha.Momento_Efetiva_Estoque = Ex_Enumeradores.Ler_Codigo(Operacao_Momento_Efetiva_Estoque.Efetiva_Ao_Gravar) Then
                 Controlador_Movimento.Linha.Efetivado_Estoque = True
+                ' Its items count in the stock with it (a product's stock is what the effected items move).
+                S9_Classes.Classe_Movimento.Marcar_Estoque_Efetivado(Controlador_Movimento.Linha, Controlador_Movimento.Controlador_Itens.Lista_Produtos_Sem_Excluidos, True)
 
             End If
 
