@@ -257,6 +257,10 @@ Public Class Classe_Funcionarios
     ''' Usar_Permissoes also his security entries, permissions, service order situations and default registers.
     ''' </summary>
     Public Overrides Sub Gravar_Linha()
+        If _Detalhe_Cli_For IsNot Nothing AndAlso IsNumeric(_Detalhe_Cli_For.Valor_Salvar) Then
+            Linha.Ordem_Cli_For = CInt(_Detalhe_Cli_For.Valor_Salvar)
+            _Detalhe_Cli_For.Inicializar()
+        End If
         Dim Ordem_Anterior = Linha.Ordem
         MyBase.Gravar_Linha()
         Gravar_Sublistas(Ordem_Anterior)
