@@ -11,7 +11,9 @@ Public Class Compromissos_Testes
         Assert.Equal("Assunto", Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco)(Sub() Classe_Compromissos.Validar(Sem_Assunto)).Nome_Campo)
 
         Dim Invertido As New View_Compromissos With {.Assunto = "Visita", .Hora_Inicial = Inicio, .Hora_Final = Inicio}
-        Assert.Equal("Hora Final", Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Incorreto)(Sub() Classe_Compromissos.Validar(Invertido)).Nome_Campo)
+        Assert.Equal("Data", Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Incorreto)(Sub() Classe_Compromissos.Validar(Invertido)).Nome_Campo)
+        Dim Sem_Fim As New View_Compromissos With {.Assunto = "Visita", .Hora_Inicial = Inicio}
+        Assert.Equal("Data Final", Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco)(Sub() Classe_Compromissos.Validar(Sem_Fim)).Nome_Campo)
 
         Classe_Compromissos.Validar(New View_Compromissos With {.Assunto = "Visita", .Hora_Inicial = Inicio, .Hora_Final = Inicio.AddMinutes(30)})
     End Sub

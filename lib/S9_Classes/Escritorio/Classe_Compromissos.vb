@@ -176,10 +176,10 @@ Public Class Classe_Compromissos
 
     Public Shared Sub Validar(Compromisso As View_Compromissos)
         If String.IsNullOrWhiteSpace(Compromisso.Assunto) Then Throw New Campo_Obrigatorio_Branco("Assunto")
-        If Not Compromisso.Hora_Inicial.HasValue Then Throw New Campo_Obrigatorio_Branco("Hora Inicial")
-        If Not Compromisso.Hora_Final.HasValue Then Throw New Campo_Obrigatorio_Branco("Hora Final")
+        If Not Compromisso.Hora_Inicial.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Inicial")
+        If Not Compromisso.Hora_Final.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Final")
         If Compromisso.Hora_Final.Value <= Compromisso.Hora_Inicial.Value Then
-            Throw New Campo_Incorreto("Hora Final", "A hora final deve ser posterior à hora inicial.")
+            Throw New Campo_Incorreto("Data", "A hora final deve ser posterior à hora inicial.")
         End If
     End Sub
 
