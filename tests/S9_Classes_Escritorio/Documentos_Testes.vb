@@ -12,4 +12,11 @@ Public Class Documentos_Testes
         Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Incorreto)(Function() Classe_Documentos.Tipo_Stream_Do_Arquivo("planilha.xls"))
     End Sub
 
+    <Fact>
+    Public Sub Documento_Sem_Arquivo_Nao_E_Gravado_E_A_Tela_Aponta_O_Botao_De_Adicionar()
+        Dim Documentos As New Classe_Documentos With {.Linha = New S9_Classe_Dados.View_Documentos With {.Titulo = "Contrato"}}
+
+        Assert.Equal("Documento", Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco)(Sub() Documentos.Gravar_Linha()).Nome_Campo)
+    End Sub
+
 End Class

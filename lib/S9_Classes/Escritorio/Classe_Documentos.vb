@@ -129,7 +129,7 @@ Public Class Classe_Documentos
     ''' <summary>Saves the document; a new one is the user's, dated now. Title and file are required.</summary>
     Public Overrides Sub Gravar_Linha()
         If String.IsNullOrWhiteSpace(Linha.Titulo) Then Throw New Campo_Obrigatorio_Branco("Título")
-        If String.IsNullOrEmpty(Linha.Arquivo) Then Throw New Campo_Obrigatorio_Branco("Arquivo", "Escolha o arquivo do documento.")
+        If String.IsNullOrEmpty(Linha.Arquivo) Then Throw New Campo_Obrigatorio_Branco("Documento", "Escolha o arquivo do documento.")
         If Linha.Ordem = 0 Then
             Linha.Ordem_Funcionario = Ordem_Usuario_Atual()
             Linha.Data_Cadastro = Date.Now
