@@ -91,6 +91,15 @@ Public Class Classe_NFe_Eventos
             End Using
             _Documento.Documento_Cancelado = True
         End If
+        ' The note's record is cancelled with the event sent, which the cancelled notes' XML export writes.
+        Dim Chave = Linha.Chave_NFe
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            For Each Nota In Contexto.Set(Of View_Movimento_Resumo_NFe)().Where(Function(R) R.Chave_Acesso = Chave).ToList()
+                Nota.Situacao = "C"
+                Nota.XML_Cancelamento = Linha.XML
+            Next
+            Contexto.SaveChanges()
+        End Using
     End Sub
 
     ''' <summary>Sends the correction letter typed (Linha.Texto).</summary>
