@@ -495,7 +495,8 @@ Public Class Classe_Movimento_NFe
     ''' <summary>
     ''' Writes the XML of the note of the movement (Controlador_Movimento) or of the selected note into the folder of the
     ''' NF-e files chosen by the user: Suporte the note as sent, Distribuicao the note with its protocol,
-    ''' Distribuicao_Cancelamento the cancellation event. Returns the file written.
+    ''' Distribuicao_Cancelamento the cancellation event, XML_Distribuicao_Carta_Correcao the last correction letter
+    ''' registered. Returns the file written.
     ''' </summary>
     Public Function Exporta_XML(Tipo As Tipo_XML, Optional Pasta As String = Nothing) As String
         Dim Nota As View_Movimento_Resumo_NFe = Item_Selecionado
@@ -509,6 +510,14 @@ Public Class Classe_Movimento_NFe
                 If Nota.Situacao <> "C" OrElse String.IsNullOrEmpty(Nota.XML_Cancelamento) Then Throw New InvalidOperationException("A nota não está cancelada.")
                 Conteudo = Nota.XML_Cancelamento
                 Sufixo = "-procEventoNFe.xml"
+            Case Tipo_XML.XML_Distribuicao_Carta_Correcao
+                Dim Chave = Nota.Chave_Acesso, Correcao As Integer = Tipo_Evento.Correcao
+                Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+                    Conteudo = Contexto.Set(Of NFe_Eventos)().Where(Function(E) E.Chave_NFe = Chave AndAlso E.Tipo_Evento = Correcao AndAlso E.Protocolo_Evento <> "").
+                        OrderByDescending(Function(E) E.Ordem).Select(Function(E) E.XML).FirstOrDefault()
+                End Using
+                If String.IsNullOrEmpty(Conteudo) Then Throw New InvalidOperationException("A nota não tem carta de correção registrada.")
+                Sufixo = "-procEventoNFe-CCe.xml"
             Case Tipo_XML.Distribuicao, Tipo_XML.XML_Distribuicao
                 If String.IsNullOrEmpty(Nota.Protocolo_Autorizacao) Then Throw New InvalidOperationException("A nota não foi autorizada.")
                 Conteudo = Nota.XML_NFe
