@@ -45,6 +45,26 @@ Public Class Movimento_Saida_Testes
     End Sub
 
     <Fact>
+    Public Sub Item_Copiado_Comeca_Nao_Efetivado_Salvo_Quando_Mantido()
+        Dim Vendido As New Movimento_Item_Saida With {.Quantidade = 2D, .Preco_Unitario = 10D}
+        Vendido.Linha_Banco_Dados.Estoque_Efetivado = 2D
+        Vendido.Linha_Banco_Dados.Efetivado_Financeiro = True.ToString()
+
+        Dim Copia As New Classe_Movimento_Saida_Tela_Saida(True)
+        Copia.Linha = New Movimento
+        Copia.Importar_Itens({Vendido}, Nothing)
+        Dim Novo = Assert.Single(Copia.Controlador_Itens.Lista_Sem_Excluidos)
+        Assert.Equal(0D, Novo.Linha_Banco_Dados.Estoque_Efetivado)
+        Assert.Equal(False.ToString(), Novo.Linha_Banco_Dados.Efetivado_Financeiro)
+        Assert.Equal(2D, Vendido.Linha_Banco_Dados.Estoque_Efetivado)
+
+        Dim Recebida As New Classe_Movimento_Saida_Tela_Saida(True)
+        Recebida.Linha = New Movimento
+        Recebida.Importar_Itens({Vendido}, Nothing, Manter_Estoque_Efetivado:=True)
+        Assert.Equal(2D, Assert.Single(Recebida.Controlador_Itens.Lista_Sem_Excluidos).Linha_Banco_Dados.Estoque_Efetivado)
+    End Sub
+
+    <Fact>
     Public Sub Estoque_Soma_Os_Itens_Do_Produto_E_Conta_O_Ja_Efetivado()
         Dim Item = Function(Ordem As Integer, Qtde As Decimal, Efetivado As Boolean)
                        Dim Novo As New Movimento_Item_Saida With {.Quantidade = Qtde}

@@ -1097,11 +1097,11 @@ Public MustInherit Class Classe_Movimento
     ''' one typed; an item refused stays out and is returned with the reason. A movement with no
     ''' customer (supplier) yet takes the one given (a row with its key Ordem).
     ''' </summary>
-    Public Function Importar_Itens(Itens As IEnumerable(Of Movimento_Item), Cli_For As Object) As Dictionary(Of Movimento_Item, Exception)
+    Public Function Importar_Itens(Itens As IEnumerable(Of Movimento_Item), Cli_For As Object, Optional Manter_Estoque_Efetivado As Boolean = False) As Dictionary(Of Movimento_Item, Exception)
         If Linha.Ordem_Cli_For = 0 AndAlso Cli_For IsNot Nothing AndAlso CInt(Cli_For.Ordem) <> 0 Then Inicia_Cli_For(CInt(Cli_For.Ordem))
         Dim Erros As New Dictionary(Of Movimento_Item, Exception)
         For Each Origem In Itens.Where(Function(I) Not I.Linha_Banco_Dados.Linha_Excluida).ToList()
-            Dim Novo = Copia_Item(Origem)
+            Dim Novo = Copia_Item(Origem, Manter_Estoque_Efetivado)
             Try
                 Controlador_Itens.Validar_Item(Novo)
                 Controlador_Itens.Lista_Adiciona_Linha(Novo)
@@ -1114,10 +1114,14 @@ Public MustInherit Class Classe_Movimento
         Return Erros
     End Function
 
-    ''' <summary>A new item of this movement with the product, quantities, prices and discounts of another movement's item.</summary>
-    Public Function Copia_Item(Origem As Movimento_Item) As Movimento_Item
+    ''' <summary>
+    ''' A new item of this movement with the product, quantities, prices and discounts of another movement's item. It
+    ''' starts not effected in stock or finance (its movement effects it, Efetiva_Estoque), unless Manter_Estoque_Efetivado.
+    ''' </summary>
+    Public Function Copia_Item(Origem As Movimento_Item, Optional Manter_Estoque_Efetivado As Boolean = False) As Movimento_Item
         Dim Novo = Controlador_Itens.Instanciar_Linha()
         JaltaRio_Funcoes.Objetos.Transfere_Dados(Origem.Linha_Banco_Dados, Novo.Linha_Banco_Dados, {"Ordem", "Ordem_Movimento", "Numero_Linha", "Linha_Excluida"}, Nothing, True)
+        If Not Manter_Estoque_Efetivado Then Novo.Linha_Banco_Dados.Estoque_Efetivado = 0 : Novo.Linha_Banco_Dados.Efetivado_Financeiro = False.ToString()
         Novo.Controlador_Movimento_Item = Controlador_Itens
         Return Novo
     End Function

@@ -116,6 +116,7 @@ Public Class Classe_Movimento_Pedido_Compra_Recebimento_Parcial
         Dim Origens = Quantidades.Keys.Where(Function(I) Not Retorno.Lista_Itens_Nao_Adicionados.ContainsKey(I)).ToList()
         For i = 0 To Math.Min(Novos.Count, Origens.Count) - 1
             Novos(i).Quantidade = Quantidades(Origens(i))
+            Novos(i).Linha_Banco_Dados.Estoque_Efetivado = Origens(i).Linha_Banco_Dados.Estoque_Efetivado
         Next
         Retorno.Movimento.Calcula_Campos_Totalizadores(Nothing)
         Retorno.Movimento.Gravar()

@@ -156,7 +156,7 @@ Public Class Classe_Transferencia_Entre_Filiais_Receber_Transferencia
         If Operacao Is Nothing Then Throw New Campo_Incorreto("Operação de Entrada", "A operação de entrada não foi encontrada.")
         Entrada.Troca_Operacao(Operacao)
         Entrada.Inicia_Cli_For(Ordem_Fornecedor)
-        Dim Erros = Entrada.Importar_Itens(Controlador_Transferencia.Controlador_Itens.Lista_Sem_Excluidos, Nothing)
+        Dim Erros = Entrada.Importar_Itens(Controlador_Transferencia.Controlador_Itens.Lista_Sem_Excluidos, Nothing, Manter_Estoque_Efetivado:=True)
         If Erros.Count > 0 Then
             Throw New Campo_Incorreto("Produtos", String.Join(vbNewLine, Erros.Select(Function(E) E.Key.Linha_Banco_Dados.Codigo & ": " & E.Value.Message)))
         End If
