@@ -131,4 +131,19 @@ Public Class NFe_Testes
         Classe_NFe_Eventos.Validar_Evento(Evento, Tipo_Evento.Correcao, "")
     End Sub
 
+    <Fact>
+    Public Sub Nota_Autorizada_Vira_Documento_Fiscal_Do_Movimento()
+        ' The answer to a sending: the batch was processed (104), the note authorised (100) in its protocol.
+        Dim Resposta = Retorno_Consulta_Situacao.Ler_Autorizacao("<retEnviNFe xmlns=""http://www.portalfiscal.inf.br/nfe""><cStat>104</cStat><xMotivo>Lote processado</xMotivo>" &
+                                                                 "<protNFe><infProt><cStat>100</cStat><xMotivo>Autorizado o uso da NF-e</xMotivo><nProt>135240000000001</nProt></infProt></protNFe></retEnviNFe>")
+        Assert.Equal(100, Resposta.cStat)
+        Dim Nota As New View_Movimento_Resumo_NFe With {.Ordem_Movimento = 7, .Modelo = "55", .Serie = "1", .Numero = 42, .Chave_Acesso = New String("3"c, 44),
+                                                        .Data_Emissao = New Date(2024, 5, 2), .Protocolo_Autorizacao = Resposta.nProt}
+        Dim Documentos As New Classe_Movimento_Documentos_Fiscais
+        Documentos.Inicia_Lista_Nao_Editavel({Preencher_Documento_Fiscal(Nota, New Movimento_Documentos_Fiscais)})
+        Dim Documento = Documentos.Resumo_Documento("55")
+        Assert.Equal({"7", "1", "42", Nota.Chave_Acesso, "135240000000001", "02/05/2024"},
+                     {CStr(Documento.Ordem_Movimento), Documento.Serie, Documento.Numero, Documento.Chave_Acesso, Documento.Protocolo_Autorizacao, Documento.Data_Emissao.Value.ToString("dd/MM/yyyy")})
+    End Sub
+
 End Class

@@ -229,6 +229,14 @@ Public Class Classe_Movimento_NFe
             Dim Valor = Function(Nome As String) Documento.Descendants(XName.Get(Nome, Namespace_NFe)).Select(Function(E) E.Value).FirstOrDefault()
             Return New Retorno_Consulta_Situacao With {.cStat = CInt(Val(Valor("cStat"))), .xMotivo = If(Valor("xMotivo"), ""), .nProt = If(Valor("nProt"), "")}
         End Function
+
+        ''' <summary>Reads the answer to a sending (retEnviNFe): the note's protocol (infProt) when there is one, else the answer itself.</summary>
+        Public Shared Function Ler_Autorizacao(XML As String) As Retorno_Consulta_Situacao
+            Dim Resposta = XDocument.Parse(XML)
+            Dim Protocolo = Resposta.Descendants(XName.Get("infProt", Namespace_NFe)).FirstOrDefault()
+            Dim Valor = Function(Nome As String) If(If(Protocolo, Resposta.Root).Descendants(XName.Get(Nome, Namespace_NFe)).Select(Function(E) E.Value).FirstOrDefault(), "")
+            Return New Retorno_Consulta_Situacao With {.cStat = CInt(Val(Valor("cStat"))), .xMotivo = Valor("xMotivo"), .nProt = Valor("nProt")}
+        End Function
     End Class
 #End Region
 
@@ -296,8 +304,7 @@ Public Class Classe_Movimento_NFe
                                         If Not String.IsNullOrEmpty(Pasta_Exportacao) Then File.WriteAllText(Path.Combine(Pasta_Exportacao, Nota.Chave_Acesso & "-nfe.xml"), Nota.XML_NFe)
                                         Gravar_Situacao(Nota, "X", "Exportada para envio por programa externo.")
                                     Else
-                                        Dim Resposta = New Servico_NFe_SEFAZ().Autorizar(Nota.XML_NFe, UF_Filial(), CBool(Ambiente.Filial_Atual.Instancia.NFe_Producao))
-                                        Gravar_Situacao(Nota, "", Resposta)
+                                        Gravar_Autorizacao(Nota, Retorno_Consulta_Situacao.Ler_Autorizacao(New Servico_NFe_SEFAZ().Autorizar(Nota.XML_NFe, UF_Filial(), CBool(Ambiente.Filial_Atual.Instancia.NFe_Producao))))
                                     End If
                                 Catch ex As Exception
                                     Lista_Erros.Add("Sequência " & Nota.Sequencia & ": " & ex.Message)
@@ -340,6 +347,7 @@ Public Class Classe_Movimento_NFe
             If Resposta.cStat = 100 Then
                 Linha.Protocolo_Autorizacao = Resposta.nProt
                 Gravar_Situacao(Linha, "A", Resposta.xMotivo)
+                Gravar_Documento_Fiscal(Linha)
                 RaiseEvent Processar_Impressao_Danfe()
             Else
                 Nota_Enviada_Com_Erro = True
@@ -370,6 +378,46 @@ Public Class Classe_Movimento_NFe
         Nota.Situacao = Situacao
         Nota.Mensagem_Retorno = Mensagem_Retorno
     End Sub
+
+    ''' <summary>
+    ''' Writes the SEFAZ's answer to the sending of a note: authorised (cStat 100) the note keeps its protocol and the
+    ''' movement's fiscal document is written; any other answer is kept in the note (E) and thrown with its reason.
+    ''' </summary>
+    Private Sub Gravar_Autorizacao(Nota As View_Movimento_Resumo_NFe, Resposta As Retorno_Consulta_Situacao)
+        If Resposta.cStat <> 100 Then
+            Gravar_Situacao(Nota, "E", Resposta.cStat & " - " & Resposta.xMotivo)
+            Throw New InvalidOperationException(Nota.Mensagem_Retorno)
+        End If
+        Nota.Protocolo_Autorizacao = Resposta.nProt
+        Gravar_Situacao(Nota, "A", Resposta.xMotivo)
+        Gravar_Documento_Fiscal(Nota)
+    End Sub
+
+    ''' <summary>Writes the authorised note as the movement's fiscal document (Movimento_Documentos_Fiscais) of its model.</summary>
+    Private Sub Gravar_Documento_Fiscal(Nota As View_Movimento_Resumo_NFe)
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Ordem_Movimento As Integer = Nota.Ordem_Movimento, Modelo_Nota As String = Nota.Modelo, Chave As String = Nota.Chave_Acesso
+            Dim Documentos = Contexto.Set(Of Movimento_Documentos_Fiscais)()
+            Dim Documento = Documentos.FirstOrDefault(Function(D) D.Ordem_Movimento = Ordem_Movimento AndAlso D.Modelo = Modelo_Nota AndAlso D.Chave_Acesso = Chave)
+            If Documento Is Nothing Then Documento = Documentos.Add(New Movimento_Documentos_Fiscais)
+            Preencher_Documento_Fiscal(Nota, Documento)
+            Contexto.SaveChanges()
+        End Using
+    End Sub
+
+    ''' <summary>Fills the movement's fiscal document with the note: model, series, number, access key, protocol and issue date.</summary>
+    Public Shared Function Preencher_Documento_Fiscal(Nota As View_Movimento_Resumo_NFe, Documento As Movimento_Documentos_Fiscais) As Movimento_Documentos_Fiscais
+        With Documento
+            .Ordem_Movimento = Nota.Ordem_Movimento
+            .Modelo = Nota.Modelo
+            .Serie = Nota.Serie
+            .Numero = CStr(Nota.Numero)
+            .Chave_Acesso = Nota.Chave_Acesso
+            .Protocolo_Autorizacao = Nota.Protocolo_Autorizacao
+            .Data_Emissao = Nota.Data_Emissao
+        End With
+        Return Documento
+    End Function
 
     Private Shared Function UF_Filial() As String
         Dim Filial = Ambiente.Filial_Atual.Instancia
@@ -465,15 +513,8 @@ Public Class Classe_Movimento_NFe
                                                         Mensagem = "Gerando a nota"
                                                         Gerar_NFe_Movimento(Identificacao)
                                                         Mensagem = "Enviando a nota"
-                                                        Dim Resposta = XDocument.Parse(New Servico_NFe_SEFAZ().Autorizar(Linha.XML_NFe, UF_Filial(), CBool(Ambiente.Filial_Atual.Instancia.NFe_Producao)))
-                                                        Dim Protocolo = Resposta.Descendants(XName.Get("infProt", Namespace_NFe)).FirstOrDefault()
-                                                        Dim Valor = Function(Nome As String) If(If(Protocolo, Resposta.Root).Descendants(XName.Get(Nome, Namespace_NFe)).Select(Function(E) E.Value).FirstOrDefault(), "")
-                                                        If Valor("cStat") = "100" Then
-                                                            Linha.Protocolo_Autorizacao = Valor("nProt")
-                                                            Gravar_Situacao(Linha, "A", Valor("xMotivo"))
-                                                            Return Nothing
-                                                        End If
-                                                        Throw New InvalidOperationException(Valor("cStat") & " - " & Valor("xMotivo"))
+                                                        Gravar_Autorizacao(Linha, Retorno_Consulta_Situacao.Ler_Autorizacao(New Servico_NFe_SEFAZ().Autorizar(Linha.XML_NFe, UF_Filial(), CBool(Ambiente.Filial_Atual.Instancia.NFe_Producao))))
+                                                        Return Nothing
                                                     Catch ex As Exception
                                                         If Linha IsNot Nothing AndAlso Linha.Ordem <> 0 Then Gravar_Situacao(Linha, "E", ex.Message)
                                                         Return ex
