@@ -95,7 +95,7 @@ Public Class Classe_Movimento_SAT
         Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
         Dim CFe = Controlador_Movimento.Controlador_Documentos_Fiscais.Resumo_Documento("59")
         If CFe Is Nothing Then Throw New InvalidOperationException("Esta venda não tem CF-e emitido.")
-        Dim Resposta = SAT_Retorno_Associar_Assinatura.Ler(New Dispositivo_SAT().Cancelar_Ultima_Venda(CFe.Numero, ""))
+        Dim Resposta = SAT_Retorno_Associar_Assinatura.Ler(New Dispositivo_SAT().Cancelar_Ultima_Venda(CFe.Chave_Acesso, ""))
         ' 07000: CF-e cancelled.
         Retorno_SAT = New Retorno With {.Codigo = Resposta.Codigo, .Mensagem = Resposta.Mensagem, .houveErro = Resposta.Codigo <> "07000"}
         Mensagem = Resposta.Mensagem
