@@ -463,8 +463,10 @@ Public Class Classe_Movimento_NFe
         If Itens.Count = 0 Then Throw New InvalidOperationException("A movimentação não tem itens.")
         Dim CFOP As String = Itens.Select(Function(I) If(String.IsNullOrEmpty(I.Codigo_CFOP_Prod_NF), I.CFOP_NF, I.Codigo_CFOP_Prod_NF)).FirstOrDefault(Function(C) Not String.IsNullOrEmpty(C))
         If String.IsNullOrEmpty(CFOP) Then Throw New InvalidOperationException("Informe o CFOP dos itens da movimentação.")
-        Dim Natureza As String = Movimento.Linha.Natureza_Movimento
-        If String.IsNullOrEmpty(Natureza) AndAlso Movimento.Controlador_Operacoes IsNot Nothing AndAlso Movimento.Controlador_Operacoes.Linha IsNot Nothing Then Natureza = Movimento.Controlador_Operacoes.Linha.Nome
+        ' The nature of the operation (natOp) is the operation's name; the movement's Natureza_Movimento is the kind of
+        ' addressee (F, J, E), which the movement screens compare with Tipo_Destino_Movimento.
+        Dim Natureza As String = Nothing
+        If Movimento.Controlador_Operacoes IsNot Nothing AndAlso Movimento.Controlador_Operacoes.Linha IsNot Nothing Then Natureza = Movimento.Controlador_Operacoes.Linha.Nome
         If String.IsNullOrEmpty(Natureza) Then Throw New InvalidOperationException("Informe a natureza da operação.")
 
         Dim Modelo_Nota As String = If(Identificacao = Identificacao_Documento.NFCe, "65", "55")
