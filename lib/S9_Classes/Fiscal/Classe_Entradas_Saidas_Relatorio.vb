@@ -119,23 +119,27 @@ Public Class Classe_Entradas_Saidas_Relatorio
         Dim Ordem_Cli_For As Integer = CInt(If(Detalhe_Cli_For.Valor_Salvar, 0))
         Dim Ordem_Prod_Serv As Integer = CInt(If(Detalhe_Prod_Serv.Valor_Salvar, 0))
         Dim Seq As Integer = Sequencia
-        Dim Naturezas As List(Of String) = Lista_Operacoes_Selecionadas.Select(Function(O) O.Nome).ToList()
+        Dim Ordens_Operacoes As List(Of Integer) = Lista_Operacoes_Selecionadas.Select(Function(O) O.Ordem).ToList()
         Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Consulta = Contexto.Set(Of Movimento)().AsNoTracking().
                 Where(Function(M) M.Entrada_Saida = Tipo AndAlso M.Ordem_Filial = Ordem_Filial AndAlso M.Data >= Inicio AndAlso M.Data < Fim)
             If Ordem_Cli_For <> 0 Then Consulta = Consulta.Where(Function(M) M.Ordem_Cli_For = Ordem_Cli_For)
             If Seq <> 0 Then Consulta = Consulta.Where(Function(M) M.Sequencia = Seq)
-            If Naturezas.Count > 0 Then Consulta = Consulta.Where(Function(M) Naturezas.Contains(M.Natureza_Movimento))
+            ' The movement's operation is read from the search view (the movement's Natureza_Movimento is the addressee's kind).
+            Dim Vistas = Contexto.Set(Of View_Movimento_Pesquisa)()
+            If Ordens_Operacoes.Count > 0 Then Consulta = Consulta.Where(Function(M) Vistas.Any(Function(V) V.Ordem_Movimento = M.Ordem AndAlso Ordens_Operacoes.Contains(V.Ordem_Operacao)))
             If Ordem_Prod_Serv <> 0 Then
                 Dim Itens = Contexto.Set(Of View_Movimento_Prod_Serv)()
                 Consulta = Consulta.Where(Function(M) Itens.Any(Function(I) I.Ordem_Movimento = M.Ordem AndAlso I.Ordem_Prod_Serv = Ordem_Prod_Serv))
             End If
             Dim Pessoas = Contexto.Set(Of Cli_For)()
+            Dim Lista_Operacoes = Contexto.Set(Of Operacoes)()
             Return Consulta.OrderBy(Function(M) M.Data).ThenBy(Function(M) M.Sequencia).
                 Select(Function(M) New Linha_Entradas_Saidas_Relatorio With {
                     .Ordem_Movimento = M.Ordem, .Sequencia = M.Sequencia, .Data = M.Data, .Ordem_Cli_For = M.Ordem_Cli_For,
                     .Nome_Cli_For = Pessoas.Where(Function(C) C.Ordem = M.Ordem_Cli_For).Select(Function(C) C.Nome).FirstOrDefault(),
-                    .Natureza = M.Natureza_Movimento, .Valor_Total = M.Preco_Final_Somado}).ToList()
+                    .Natureza = Lista_Operacoes.Where(Function(O) Vistas.Any(Function(V) V.Ordem_Movimento = M.Ordem AndAlso V.Ordem_Operacao = O.Ordem)).Select(Function(O) O.Nome).FirstOrDefault(),
+                    .Valor_Total = M.Preco_Final_Somado}).ToList()
         End Using
     End Function
 
