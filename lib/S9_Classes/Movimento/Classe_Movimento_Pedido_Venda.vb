@@ -88,7 +88,6 @@ Public Class Classe_Movimento_Pedido_Venda
         For i = 0 To Itens.Count - 1
             Novos(i).Quantidade = Quantidades(Itens(i))
             Novos(i).Linha_Banco_Dados.Saldo = 0
-            Novos(i).Linha_Banco_Dados.Estoque_Efetivado = 0
         Next
         Venda.Calcula_Campos_Totalizadores(Nothing)
         Gravar(Venda)

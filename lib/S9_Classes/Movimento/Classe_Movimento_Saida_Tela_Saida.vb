@@ -122,9 +122,6 @@ Public Class Classe_Movimento_Saida_Tela_Saida
             Dim Entrada = Entrada_Da_Saida(Da_Saida.Key)
             For Each Item In Da_Saida
                 Dim Devolvido = Entrada.Copia_Item(Item)
-                ' As the exchange's item header does: the copy is not taken as effected in stock or finance with the sale's.
-                Devolvido.Linha_Banco_Dados.Estoque_Efetivado = 0
-                Devolvido.Linha_Banco_Dados.Efetivado_Financeiro = False.ToString()
                 Entrada.Controlador_Itens.Lista_Adiciona_Linha(Devolvido)
                 If Item.Linha_Banco_Dados.Ordem <> 0 Then _Itens_Devolvidos(Item.Linha_Banco_Dados.Ordem) = Devolvido
             Next
