@@ -165,12 +165,17 @@ Public Class Classe_Financeiro_Contas_Filtros_v2
         Return {Tipos_Conta.Cart_o_de_Cr_dito, Tipos_Conta.Cart_o_de_D_bito, Tipos_Conta.Cart_o_de_Conv_nio, Tipos_Conta.Cartoes}.Select(Function(T) Codigo(T)).ToList()
     End Function
 
+    ''' <summary>The codes (Tipo) of the booklet kinds of account: Carne and Carnê.</summary>
+    Public Shared Function Codigos_Carne() As List(Of String)
+        Return {Tipos_Conta.Carne, Tipos_Conta.Carnê}.Select(Function(T) Codigo(T)).ToList()
+    End Function
+
     ''' <summary>The codes (Tipo) of the kinds of account ticked.</summary>
     Public Function Tipos_Marcados() As List(Of String)
         Dim Tipos As New List(Of String)
         If Tipo_Conta_Cheque Then Tipos.AddRange({Codigo(Tipos_Conta.Cheque), Codigo(Tipos_Conta.Cheque_Pre), Codigo(Tipos_Conta.Cheque_A_Vista), Codigo(Tipos_Conta.Cheque_Prazo)})
         If Tipo_Conta_Boleto Then Tipos.Add(Codigo(Tipos_Conta.Boleto))
-        If Tipo_Conta_Carne Then Tipos.AddRange({Codigo(Tipos_Conta.Carne), Codigo(Tipos_Conta.Carnê)})
+        If Tipo_Conta_Carne Then Tipos.AddRange(Codigos_Carne())
         If Tipo_Conta_Carteira Then Tipos.Add(Codigo(Tipos_Conta.Carteira))
         If Tipo_Conta_Cartao_Credito Then Tipos.Add(Codigo(Tipos_Conta.Cart_o_de_Cr_dito))
         If Tipo_Conta_Cartao_Debito Then Tipos.Add(Codigo(Tipos_Conta.Cart_o_de_D_bito))

@@ -286,14 +286,13 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
     ''' <summary>The receivable accounts of kind Boleto or Carnê of the current branch that have our number (their slip was made).</summary>
     Public Shared Function Contar_Boletos_Carnes_Emitidos() As Integer
         Dim Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber)
-        Dim Boleto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Boleto)
-        Dim Carne = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Carne)
-        Dim Carne_Acento = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Carnê)
+        Dim Boletos_Carnes = Classe_Financeiro_Contas_Filtros_v2.Codigos_Carne()
+        Boletos_Carnes.Add(Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Boleto))
         Dim Filial As Integer = If(S9_Ambiente.Ambiente.Filial_Atual.Instancia Is Nothing, 0, CInt(S9_Ambiente.Ambiente.Filial_Atual.Instancia.Ordem))
         Using Contexto = S9DbContext.Conectar(S9_Ambiente.Ambiente.Banco_Dados.Conexao_Shop9, S9_Ambiente.Ambiente.Banco_Dados.Caminho_ArqID)
             Return Contexto.Set(Of Financeiro_Contas)().Count(
                 Function(C) C.Pagar_Receber = Receber AndAlso (Filial = 0 OrElse C.Ordem_Filial = Filial) AndAlso
-                            (C.Tipo = Boleto OrElse C.Tipo = Carne OrElse C.Tipo = Carne_Acento OrElse C.Tipo_Conta = Boleto OrElse C.Tipo_Conta = Carne OrElse C.Tipo_Conta = Carne_Acento) AndAlso
+                            (Boletos_Carnes.Contains(C.Tipo) OrElse Boletos_Carnes.Contains(C.Tipo_Conta)) AndAlso
                             C.Nosso_Numero IsNot Nothing AndAlso C.Nosso_Numero <> "")
         End Using
     End Function

@@ -131,9 +131,8 @@ Public Class Classe_Gera_Boletos
     Private Function Gerar(Contas As List(Of Integer), Texto As String, Avancou As Action(Of Integer, Integer)) As List(Of String)
         Dim Erros As New List(Of String)
         If Contas.Count = 0 Then Return Erros
-        Dim Boleto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Boleto)
-        Dim Carne_Codigo = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Carne)
-        Dim Carne_Acento = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Carnê)
+        Dim Boletos_Carnes = Classe_Financeiro_Contas_Filtros_v2.Codigos_Carne()
+        Boletos_Carnes.Add(Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Boleto))
 
         Using Contexto = S9DbContext.Conectar(If(_Conexao, Ambiente.Banco_Dados.Conexao_Shop9), Ambiente.Banco_Dados.Caminho_ArqID)
             For Posicao = 1 To Contas.Count
@@ -141,7 +140,7 @@ Public Class Classe_Gera_Boletos
                 Try
                     Dim Conta = Contexto.Set(Of Financeiro_Contas)().FirstOrDefault(Function(C) C.Ordem = Ordem)
                     If Conta Is Nothing Then Throw New InvalidOperationException("conta não encontrada.")
-                    If Not {Boleto, Carne_Codigo, Carne_Acento}.Contains(Conta.Tipo) AndAlso Not {Boleto, Carne_Codigo, Carne_Acento}.Contains(Conta.Tipo_Conta) Then
+                    If Not Boletos_Carnes.Contains(Conta.Tipo) AndAlso Not Boletos_Carnes.Contains(Conta.Tipo_Conta) Then
                         Throw New InvalidOperationException("a conta não é um boleto.")
                     End If
                     Dim Conta_Bancaria = Contexto.Set(Of Contas_Bancarias)().FirstOrDefault(Function(C) C.Ordem = Conta.Ordem_Conta_Bancaria)

@@ -114,7 +114,7 @@ Public Class Classe_Emissao_Carne_Codigo_Barras_Relatorio
         Try
             Dim Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber)
             Dim Aberto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
-            Dim Carnes = {Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Carne), Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Carnê)}
+            Dim Carnes = Classe_Financeiro_Contas_Filtros_v2.Codigos_Carne()
             Dim Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Saida))
             Dim Filial = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Filial), Cliente = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Cliente)
             Dim Com_Data = Utiliza_Data = 1

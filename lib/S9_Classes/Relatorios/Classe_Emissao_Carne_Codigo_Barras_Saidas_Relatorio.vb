@@ -47,7 +47,7 @@ Public Class Classe_Emissao_Carne_Codigo_Barras_Saidas_Relatorio
         Try
             Dim Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Saida))
             Dim Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber)
-            Dim Carnes = {Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Carne), Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Carnê)}
+            Dim Carnes = Classe_Financeiro_Contas_Filtros_v2.Codigos_Carne()
             Dim Sequencia = _Sequencia, Filial = _Ordem_Filial
             Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
                 Dim Venda = Contexto.Set(Of Movimento)().AsNoTracking().FirstOrDefault(Function(M) M.Sequencia = Sequencia AndAlso M.Ordem_Filial = Filial AndAlso M.Entrada_Saida = Saida)
