@@ -304,7 +304,7 @@ Public Class Classe_Movimento_NFe
                                         If Not String.IsNullOrEmpty(Pasta_Exportacao) Then File.WriteAllText(Path.Combine(Pasta_Exportacao, Nota.Chave_Acesso & "-nfe.xml"), Nota.XML_NFe)
                                         Gravar_Situacao(Nota, "X", "Exportada para envio por programa externo.")
                                     Else
-                                        Gravar_Autorizacao(Nota, Retorno_Consulta_Situacao.Ler_Autorizacao(New Servico_NFe_SEFAZ().Autorizar(Nota.XML_NFe, UF_Filial(), CBool(Ambiente.Filial_Atual.Instancia.NFe_Producao))))
+                                        Gravar_Autorizacao(Nota, Retorno_Consulta_Situacao.Ler_Autorizacao(New Servico_NFe_SEFAZ().Autorizar(Nota.XML_NFe, UF_Filial(), Producao_Filial())))
                                     End If
                                 Catch ex As Exception
                                     Lista_Erros.Add("Sequência " & Nota.Sequencia & ": " & ex.Message)
@@ -321,7 +321,7 @@ Public Class Classe_Movimento_NFe
         Try
             If Item_Selecionado Is Nothing Then Throw New InvalidOperationException("Selecione uma NF-e.")
             Mensagem = "Consultando NF-e"
-            RetconsSitNFe = Retorno_Consulta_Situacao.Ler(New Servico_NFe_SEFAZ().Consultar_Situacao(Item_Selecionado.Chave_Acesso, UF_Filial(), CBool(Ambiente.Filial_Atual.Instancia.NFe_Producao)))
+            RetconsSitNFe = Retorno_Consulta_Situacao.Ler(New Servico_NFe_SEFAZ().Consultar_Situacao(Item_Selecionado.Chave_Acesso, UF_Filial(), Producao_Filial()))
             Mensagem = RetconsSitNFe.cStat & " - " & RetconsSitNFe.xMotivo
             RaiseEvent Consulta_WebService_Concluida()
         Catch ex As Exception
@@ -342,7 +342,7 @@ Public Class Classe_Movimento_NFe
                 Throw New InvalidOperationException("A nota do movimento não foi encontrada.")
             End If
             Item_Selecionado = Linha
-            Dim Resposta = Retorno_Consulta_Situacao.Ler(New Servico_NFe_SEFAZ().Consultar_Situacao(Linha.Chave_Acesso, UF_Filial(), CBool(Ambiente.Filial_Atual.Instancia.NFe_Producao)))
+            Dim Resposta = Retorno_Consulta_Situacao.Ler(New Servico_NFe_SEFAZ().Consultar_Situacao(Linha.Chave_Acesso, UF_Filial(), Producao_Filial()))
             RetconsSitNFe = Resposta
             If Resposta.cStat = 100 Then
                 Linha.Protocolo_Autorizacao = Resposta.nProt
@@ -422,6 +422,11 @@ Public Class Classe_Movimento_NFe
     Private Shared Function UF_Filial() As String
         Dim Filial = Ambiente.Filial_Atual.Instancia
         Return If(Filial Is Nothing, "", CStr(Filial.UF))
+    End Function
+
+    ''' <summary>Whether the current branch issues its notes in production (tpAmb 1), else in homologation.</summary>
+    Private Shared Function Producao_Filial() As Boolean
+        Return CBool(Ambiente.Filial_Atual.Instancia.NFe_Producao)
     End Function
 #End Region
 
@@ -515,7 +520,7 @@ Public Class Classe_Movimento_NFe
                                                         Mensagem = "Gerando a nota"
                                                         Gerar_NFe_Movimento(Identificacao)
                                                         Mensagem = "Enviando a nota"
-                                                        Gravar_Autorizacao(Linha, Retorno_Consulta_Situacao.Ler_Autorizacao(New Servico_NFe_SEFAZ().Autorizar(Linha.XML_NFe, UF_Filial(), CBool(Ambiente.Filial_Atual.Instancia.NFe_Producao))))
+                                                        Gravar_Autorizacao(Linha, Retorno_Consulta_Situacao.Ler_Autorizacao(New Servico_NFe_SEFAZ().Autorizar(Linha.XML_NFe, UF_Filial(), Producao_Filial())))
                                                         Return Nothing
                                                     Catch ex As Exception
                                                         If Linha IsNot Nothing AndAlso Linha.Ordem <> 0 Then Gravar_Situacao(Linha, "E", ex.Message)
@@ -555,7 +560,7 @@ Public Class Classe_Movimento_NFe
                 Sufixo = "-procEventoNFe.xml"
             Case Tipo_XML.XML_Distribuicao_Carta_Correcao
                 Dim Chave = Nota.Chave_Acesso, Correcao As Integer = Tipo_Evento.Correcao
-                Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+                Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
                     Conteudo = Contexto.Set(Of NFe_Eventos)().Where(Function(E) E.Chave_NFe = Chave AndAlso E.Tipo_Evento = Correcao AndAlso E.Protocolo_Evento <> "").
                         OrderByDescending(Function(E) E.Ordem).Select(Function(E) E.XML).FirstOrDefault()
                 End Using
