@@ -160,17 +160,10 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
                 Forma.Ordem_Formas_Recebimento_Pagamento = Registro.Ordem
                 If Forma.Ordem_Cli_For = 0 Then Forma.Ordem_Cli_For = Registro.Ordem_Cli_For
                 Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)().Add(Forma)
-                Contas.Add(New Financeiro_Contas With {
-                    .Pagar_Receber = Primeira.Pagar_Receber, .Tipo = Forma.Tipo, .Descricao = If(Formas.Descricao_Contas, Primeira.Descricao), .Ordem_Cli_For = Forma.Ordem_Cli_For,
-                    .Ordem_Vendedor1 = If(Formas.Ordem_Vendedor1 <> 0, Formas.Ordem_Vendedor1, Primeira.Ordem_Vendedor1),
-                    .Ordem_Vendedor2 = If(Formas.Ordem_Vendedor2 <> 0, Formas.Ordem_Vendedor2, Primeira.Ordem_Vendedor2),
-                    .Ordem_Filial = Primeira.Ordem_Filial, .Ordem_Plano_Contas3 = Primeira.Ordem_Plano_Contas3, .Ordem_Financeiro_Relacao = Primeira.Ordem,
-                    .Ordem_Caixa = Registro.Ordem_Caixa, .Data_Emissao = Data, .Data_Vencimento = Forma.Data_Vencimento,
-                    .Valor_Base = Forma.Valor, .Valor_Total = Forma.Valor, .Valor_Taxa = Forma.Valor_Taxa, .Situacao = Aberto,
-                    .Cheque_Numero = Forma.Cheque_Numero, .Cheque_Chave_Unica = Forma.Cheque_Chave_Unica, .Ordem_Banco = Forma.Ordem_Banco,
-                    .Cartao_Numero = Forma.Cartao_Numero, .Ordem_Administradora_Cartao = Forma.Ordem_Administradora_Cartao,
-                    .Ordem_Conta_Bancaria = Forma.Ordem_Conta_Bancaria, .Conta_Prevista = Forma.Conta_Prevista, .Tela_Origem = Tela_Origem.ToString(),
-                    .Ordem_Formas_Recebimento_Pagamento_Origem = Registro.Ordem})
+                Dim Conta = Formas.Conta_Da_Forma(Forma, Primeira.Pagar_Receber, Primeira.Descricao, Forma.Ordem_Cli_For, Primeira.Ordem_Filial,
+                                                  Primeira.Ordem_Plano_Contas3, Primeira.Ordem_Vendedor1, Primeira.Ordem_Vendedor2, Data, Tela_Origem)
+                Conta.Ordem_Financeiro_Relacao = Primeira.Ordem
+                Contas.Add(Conta)
             Next
             Dim Conta_Paga = Formas.Controlador_Conta_Paga_Cartao.Gerar_Conta(Primeira.Ordem_Filial, Registro.Ordem_Caixa, Data, Tela_Origem)
             If Conta_Paga IsNot Nothing Then

@@ -682,17 +682,9 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
         Next
         Dim Data = If(Registro.Data, Date.Today)
         Dim Novas = Formas.Controlador_Cheques.Lista_Formas_Contas.Concat(Formas.Controlador_Cartoes.Lista_Formas_Contas).Concat(Formas.Controlador_Parcelamento.Lista_Formas_Contas).
-            Select(Function(Forma) New Financeiro_Contas With {
-                .Pagar_Receber = Registro.Pagar_Receber, .Tipo = Forma.Tipo, .Descricao = If(Formas.Descricao_Contas, "Movimento " & Movimento.Sequencia),
-                .Ordem_Cli_For = If(Forma.Ordem_Cli_For <> 0, Forma.Ordem_Cli_For, Movimento.Ordem_Cli_For), .Ordem_Filial = Movimento.Ordem_Filial,
-                .Ordem_Vendedor1 = If(Formas.Ordem_Vendedor1 <> 0, Formas.Ordem_Vendedor1, Movimento.Ordem_Vendedor1),
-                .Ordem_Vendedor2 = If(Formas.Ordem_Vendedor2 <> 0, Formas.Ordem_Vendedor2, Movimento.Ordem_Vendedor2),
-                .Ordem_Plano_Contas3 = Ordem_Plano_Contas3, .Ordem_Caixa = Registro.Ordem_Caixa, .Data_Emissao = Data, .Data_Vencimento = Forma.Data_Vencimento,
-                .Valor_Base = Forma.Valor, .Valor_Total = Forma.Valor, .Valor_Taxa = Forma.Valor_Taxa, .Situacao = Aberto,
-                .Cheque_Numero = Forma.Cheque_Numero, .Cheque_Chave_Unica = Forma.Cheque_Chave_Unica, .Ordem_Banco = Forma.Ordem_Banco,
-                .Cartao_Numero = Forma.Cartao_Numero, .Ordem_Administradora_Cartao = Forma.Ordem_Administradora_Cartao,
-                .Ordem_Conta_Bancaria = Forma.Ordem_Conta_Bancaria, .Conta_Prevista = Forma.Conta_Prevista, .Tela_Origem = Formas.Tela_Origem.ToString(),
-                .Ordem_Formas_Recebimento_Pagamento_Origem = Registro.Ordem}).ToList()
+            Select(Function(Forma) Formas.Conta_Da_Forma(Forma, Registro.Pagar_Receber, "Movimento " & Movimento.Sequencia,
+                                                         If(Forma.Ordem_Cli_For <> 0, Forma.Ordem_Cli_For, Movimento.Ordem_Cli_For), Movimento.Ordem_Filial,
+                                                         Ordem_Plano_Contas3, Movimento.Ordem_Vendedor1, Movimento.Ordem_Vendedor2, Data, Formas.Tela_Origem)).ToList()
         For Each Conta In Novas
             Contas.Add(Conta)
         Next
@@ -703,6 +695,27 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
         Next
         Movimento.Ordem_Financeiro = Pai
     End Sub
+
+    ''' <summary>
+    ''' The open account a form of this settlement (a cheque, card slip or installment) becomes once the settlement is
+    ''' written: of the form's kind, due date, value and cheque, card and bank data, of the person, branch, chart of
+    ''' accounts and kind (Pagar_Receber) given, issued on Data, with the settlement's cash register, description (else
+    ''' Descricao) and sellers (else Vendedor1, Vendedor2), and the settlement as its origin.
+    ''' </summary>
+    Public Function Conta_Da_Forma(Forma As Financeiro_Formas_Recebimento_Pagamento_Contas_v2, Pagar_Receber As String, Descricao As String,
+                                   Ordem_Cli_For As Integer, Ordem_Filial As Integer, Ordem_Plano_Contas3 As Integer, Vendedor1 As Integer,
+                                   Vendedor2 As Integer, Data As Date, Origem As Tela_De_Origem) As Financeiro_Contas
+        Return New Financeiro_Contas With {
+            .Pagar_Receber = Pagar_Receber, .Tipo = Forma.Tipo, .Descricao = If(Descricao_Contas, Descricao), .Ordem_Cli_For = Ordem_Cli_For,
+            .Ordem_Vendedor1 = If(Ordem_Vendedor1 <> 0, Ordem_Vendedor1, Vendedor1), .Ordem_Vendedor2 = If(Ordem_Vendedor2 <> 0, Ordem_Vendedor2, Vendedor2),
+            .Ordem_Filial = Ordem_Filial, .Ordem_Plano_Contas3 = Ordem_Plano_Contas3, .Ordem_Caixa = _Linha.Ordem_Caixa, .Data_Emissao = Data,
+            .Data_Vencimento = Forma.Data_Vencimento, .Valor_Base = Forma.Valor, .Valor_Total = Forma.Valor, .Valor_Taxa = Forma.Valor_Taxa,
+            .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto),
+            .Cheque_Numero = Forma.Cheque_Numero, .Cheque_Chave_Unica = Forma.Cheque_Chave_Unica, .Ordem_Banco = Forma.Ordem_Banco,
+            .Cartao_Numero = Forma.Cartao_Numero, .Ordem_Administradora_Cartao = Forma.Ordem_Administradora_Cartao,
+            .Ordem_Conta_Bancaria = Forma.Ordem_Conta_Bancaria, .Conta_Prevista = Forma.Conta_Prevista, .Tela_Origem = Origem.ToString(),
+            .Ordem_Formas_Recebimento_Pagamento_Origem = _Linha.Ordem}
+    End Function
 
     ''' <summary>
     ''' Reads the settlement of the movement Ordem_Movimento: its amounts and charges, and its cheques, card slips and
