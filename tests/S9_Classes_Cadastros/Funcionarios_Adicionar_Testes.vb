@@ -29,9 +29,9 @@ Public Class Funcionarios_Adicionar_Testes
     <Fact>
     Public Sub As_Permissoes_Do_Funcionario_Sao_Mostradas_Pela_Pasta_Da_Tela()
         Dim Controlador As New Classe_Permissoes_Funcionario
-        Controlador.Inicia_Lista_Nao_Editavel({New Funcionarios_Conf With {.Tela = "Tela_Operacoes", .Pasta = "Tela_Operacoes", .ID = "A"},
-                                               New Funcionarios_Conf With {.Tela = "Tela_Funcionarios", .Pasta = "", .ID = "B"},
-                                               New Funcionarios_Conf With {.Tela = "Tela_Funcionarios", .Pasta = "Tela_Funcionarios", .ID = "C"}})
+        Controlador.Inicia_Lista_Nao_Editavel({New Funcionarios_Conf With {.Tela = "Tela_Operacoes", .ID = "A"},
+                                               New Funcionarios_Conf With {.Tela = "Tela_Funcionarios", .ID = "B"},
+                                               New Funcionarios_Conf With {.Tela = "Tela_Funcionarios", .ID = "C"}})
 
         Controlador.Filtrar_Pasta("Tela_Funcionarios")
 

@@ -120,7 +120,7 @@ Public Class Hub_ProdServ_Testes
         Dim Itens = {New Contagem_Estoque_Itens With {.Ordem = 1, .Qtde_Existente = 5, .Qtde_Digitada = 5},
                      New Contagem_Estoque_Itens With {.Ordem = 2, .Qtde_Existente = 5, .Qtde_Digitada = 3},
                      New Contagem_Estoque_Itens With {.Ordem = 3, .Qtde_Existente = 5, .Qtde_Digitada = Nothing},
-                     New Contagem_Estoque_Itens With {.Ordem = 4, .Qtde_Existente = 5, .Qtde_Digitada = 8, .Corrigir = "N"},
+                     New Contagem_Estoque_Itens With {.Ordem = 4, .Qtde_Existente = 5, .Qtde_Digitada = 8, .Corrigir = False},
                      New Contagem_Estoque_Itens With {.Ordem = 5, .Qtde_Existente = 0, .Qtde_Digitada = 2}}
         Assert.Equal({2, 5}, Classe_Contagem_Estoque.Itens_A_Acertar(Itens).Select(Function(I) I.Ordem).ToArray())
     End Sub

@@ -48,14 +48,14 @@ Public Class Movimento_Saida_Testes
     Public Sub Item_Copiado_Comeca_Nao_Efetivado_Salvo_Quando_Mantido()
         Dim Vendido As New Movimento_Item_Saida With {.Quantidade = 2D, .Preco_Unitario = 10D}
         Vendido.Linha_Banco_Dados.Estoque_Efetivado = 2D
-        Vendido.Linha_Banco_Dados.Efetivado_Financeiro = True.ToString()
+        Vendido.Linha_Banco_Dados.Efetivado_Financeiro = True
 
         Dim Copia As New Classe_Movimento_Saida_Tela_Saida(True)
         Copia.Linha = New Movimento
         Copia.Importar_Itens({Vendido}, Nothing)
         Dim Novo = Assert.Single(Copia.Controlador_Itens.Lista_Sem_Excluidos)
         Assert.Equal(0D, Novo.Linha_Banco_Dados.Estoque_Efetivado)
-        Assert.Equal(False.ToString(), Novo.Linha_Banco_Dados.Efetivado_Financeiro)
+        Assert.False(Novo.Linha_Banco_Dados.Efetivado_Financeiro)
         Assert.Equal(2D, Vendido.Linha_Banco_Dados.Estoque_Efetivado)
 
         Dim Recebida As New Classe_Movimento_Saida_Tela_Saida(True)

@@ -16,12 +16,12 @@ Public Class Cli_For
         End Set
     End Property
 
-    Private _Autoriza_Recebimento_Email_Marketing As String
-    Public Property Autoriza_Recebimento_Email_Marketing As String
+    Private _Autoriza_Recebimento_Email_Marketing As Boolean
+    Public Property Autoriza_Recebimento_Email_Marketing As Boolean
         Get
             Return _Autoriza_Recebimento_Email_Marketing
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Autoriza_Recebimento_Email_Marketing, value)
         End Set
     End Property
@@ -146,12 +146,12 @@ Public Class Cli_For
         End Set
     End Property
 
-    Private _Cliente_Balcao As String
-    Public Property Cliente_Balcao As String
+    Private _Cliente_Balcao As Boolean
+    Public Property Cliente_Balcao As Boolean
         Get
             Return _Cliente_Balcao
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Cliente_Balcao, value)
         End Set
     End Property
@@ -176,12 +176,12 @@ Public Class Cli_For
         End Set
     End Property
 
-    Private _Compra_Cartao_Convenio As String
-    Public Property Compra_Cartao_Convenio As String
+    Private _Compra_Cartao_Convenio As Boolean
+    Public Property Compra_Cartao_Convenio As Boolean
         Get
             Return _Compra_Cartao_Convenio
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Compra_Cartao_Convenio, value)
         End Set
     End Property
@@ -206,52 +206,52 @@ Public Class Cli_For
         End Set
     End Property
 
-    Private _Compra_Cheque As String
-    Public Property Compra_Cheque As String
+    Private _Compra_Cheque As Boolean
+    Public Property Compra_Cheque As Boolean
         Get
             Return _Compra_Cheque
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Compra_Cheque, value)
         End Set
     End Property
 
-    Private _Compra_Cheque_Pre As String
-    Public Property Compra_Cheque_Pre As String
+    Private _Compra_Cheque_Pre As Boolean
+    Public Property Compra_Cheque_Pre As Boolean
         Get
             Return _Compra_Cheque_Pre
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Compra_Cheque_Pre, value)
         End Set
     End Property
 
-    Private _Compra_Parcelado_Boleto As String
-    Public Property Compra_Parcelado_Boleto As String
+    Private _Compra_Parcelado_Boleto As Boolean
+    Public Property Compra_Parcelado_Boleto As Boolean
         Get
             Return _Compra_Parcelado_Boleto
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Compra_Parcelado_Boleto, value)
         End Set
     End Property
 
-    Private _Compra_Parcelado_Carne As String
-    Public Property Compra_Parcelado_Carne As String
+    Private _Compra_Parcelado_Carne As Boolean
+    Public Property Compra_Parcelado_Carne As Boolean
         Get
             Return _Compra_Parcelado_Carne
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Compra_Parcelado_Carne, value)
         End Set
     End Property
 
-    Private _Compra_Parcelado_Carteira As String
-    Public Property Compra_Parcelado_Carteira As String
+    Private _Compra_Parcelado_Carteira As Boolean
+    Public Property Compra_Parcelado_Carteira As Boolean
         Get
             Return _Compra_Parcelado_Carteira
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Compra_Parcelado_Carteira, value)
         End Set
     End Property
@@ -517,12 +517,12 @@ Public Class Cli_For
         End Set
     End Property
 
-    Private _Sem_Mala_Direta As String
-    Public Property Sem_Mala_Direta As String
+    Private _Sem_Mala_Direta As Boolean
+    Public Property Sem_Mala_Direta As Boolean
         Get
             Return _Sem_Mala_Direta
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Sem_Mala_Direta, value)
         End Set
     End Property
@@ -567,12 +567,12 @@ Public Class Cli_For
         End Set
     End Property
 
-    Private _Vendedor_Exclusivo As String
-    Public Property Vendedor_Exclusivo As String
+    Private _Vendedor_Exclusivo As Boolean
+    Public Property Vendedor_Exclusivo As Boolean
         Get
             Return _Vendedor_Exclusivo
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Vendedor_Exclusivo, value)
         End Set
     End Property

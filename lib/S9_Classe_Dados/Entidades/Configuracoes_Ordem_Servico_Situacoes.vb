@@ -16,12 +16,12 @@ Public Class Configuracoes_Ordem_Servico_Situacoes
         End Set
     End Property
 
-    Private _Concluida As String
-    Public Property Concluida As String
+    Private _Concluida As Boolean
+    Public Property Concluida As Boolean
         Get
             Return _Concluida
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Concluida, value)
         End Set
     End Property

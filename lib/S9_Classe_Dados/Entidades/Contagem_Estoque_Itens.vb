@@ -98,12 +98,12 @@ Public Class Contagem_Estoque_Itens
         End Set
     End Property
 
-    Private _Corrigir As String
-    Public Property Corrigir As String
+    Private _Corrigir As Boolean?
+    Public Property Corrigir As Boolean?
         Get
             Return _Corrigir
         End Get
-        Set(value As String)
+        Set(value As Boolean?)
             SetProperty(_Corrigir, value)
         End Set
     End Property

@@ -126,12 +126,12 @@ Public Class Filiais
         End Set
     End Property
 
-    Private _Utilizo_Modulos_Fiscais As String
-    Public Property Utilizo_Modulos_Fiscais As String
+    Private _Utilizo_Modulos_Fiscais As Boolean
+    Public Property Utilizo_Modulos_Fiscais As Boolean
         Get
             Return _Utilizo_Modulos_Fiscais
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Utilizo_Modulos_Fiscais, value)
         End Set
     End Property

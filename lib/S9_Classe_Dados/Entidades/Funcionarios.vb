@@ -66,12 +66,12 @@ Public Class Funcionarios
         End Set
     End Property
 
-    Private _Filial_Todas As String
-    Public Property Filial_Todas As String
+    Private _Filial_Todas As Boolean
+    Public Property Filial_Todas As Boolean
         Get
             Return _Filial_Todas
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Filial_Todas, value)
         End Set
     End Property
@@ -116,12 +116,12 @@ Public Class Funcionarios
         End Set
     End Property
 
-    Private _Senha_Expirada As String
-    Public Property Senha_Expirada As String
+    Private _Senha_Expirada As Boolean
+    Public Property Senha_Expirada As Boolean
         Get
             Return _Senha_Expirada
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Senha_Expirada, value)
         End Set
     End Property

@@ -58,12 +58,12 @@ Public Class Funcionarios_Conf
         End Set
     End Property
 
-    Private _Pasta As String
-    Public Property Pasta As String
+    Private _Pasta As Boolean
+    Public Property Pasta As Boolean
         Get
             Return _Pasta
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Pasta, value)
         End Set
     End Property

@@ -26,12 +26,12 @@ Public Class Layout_Impressao_Campos
         End Set
     End Property
 
-    Private _Borda_Arredondada As String
-    Public Property Borda_Arredondada As String
+    Private _Borda_Arredondada As Boolean
+    Public Property Borda_Arredondada As Boolean
         Get
             Return _Borda_Arredondada
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Borda_Arredondada, value)
         End Set
     End Property
@@ -66,12 +66,12 @@ Public Class Layout_Impressao_Campos
         End Set
     End Property
 
-    Private _Cor_Fonte_Invertida As String
-    Public Property Cor_Fonte_Invertida As String
+    Private _Cor_Fonte_Invertida As Boolean
+    Public Property Cor_Fonte_Invertida As Boolean
         Get
             Return _Cor_Fonte_Invertida
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Cor_Fonte_Invertida, value)
         End Set
     End Property
@@ -106,12 +106,12 @@ Public Class Layout_Impressao_Campos
         End Set
     End Property
 
-    Private _Italico As String
-    Public Property Italico As String
+    Private _Italico As Boolean
+    Public Property Italico As Boolean
         Get
             Return _Italico
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Italico, value)
         End Set
     End Property
@@ -136,12 +136,12 @@ Public Class Layout_Impressao_Campos
         End Set
     End Property
 
-    Private _Negrito As String
-    Public Property Negrito As String
+    Private _Negrito As Boolean
+    Public Property Negrito As Boolean
         Get
             Return _Negrito
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Negrito, value)
         End Set
     End Property

@@ -166,12 +166,12 @@ Public Class Layout_Impressao_Linhas_Variaveis
         End Set
     End Property
 
-    Private _Ultima_Linha As String
-    Public Property Ultima_Linha As String
+    Private _Ultima_Linha As Boolean
+    Public Property Ultima_Linha As Boolean
         Get
             Return _Ultima_Linha
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Ultima_Linha, value)
         End Set
     End Property

@@ -87,32 +87,32 @@ Public Class Movimento
         End Set
     End Property
 
-    Private _Aguardando_Cliente_Final As String
-    Public Property Aguardando_Cliente_Final As String
+    Private _Aguardando_Cliente_Final As Boolean
+    Public Property Aguardando_Cliente_Final As Boolean
         Get
             Return _Aguardando_Cliente_Final
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Aguardando_Cliente_Final, value)
         End Set
     End Property
 
-    Private _Alteracoes_Offline As String
-    Public Property Alteracoes_Offline As String
+    Private _Alteracoes_Offline As Boolean
+    Public Property Alteracoes_Offline As Boolean
         Get
             Return _Alteracoes_Offline
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Alteracoes_Offline, value)
         End Set
     End Property
 
-    Private _Apagado As String
-    Public Property Apagado As String
+    Private _Apagado As Boolean
+    Public Property Apagado As Boolean
         Get
             Return _Apagado
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Apagado, value)
         End Set
     End Property
@@ -247,12 +247,12 @@ Public Class Movimento
         End Set
     End Property
 
-    Private _Desefetivado_Financeiro As String
-    Public Property Desefetivado_Financeiro As String
+    Private _Desefetivado_Financeiro As Boolean
+    Public Property Desefetivado_Financeiro As Boolean
         Get
             Return _Desefetivado_Financeiro
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Desefetivado_Financeiro, value)
         End Set
     End Property
@@ -297,12 +297,12 @@ Public Class Movimento
         End Set
     End Property
 
-    Private _Efetivado_Financeiro As String
-    Public Property Efetivado_Financeiro As String
+    Private _Efetivado_Financeiro As Boolean
+    Public Property Efetivado_Financeiro As Boolean
         Get
             Return _Efetivado_Financeiro
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Efetivado_Financeiro, value)
         End Set
     End Property
@@ -377,12 +377,12 @@ Public Class Movimento
         End Set
     End Property
 
-    Private _Gravando_Ticket As String
-    Public Property Gravando_Ticket As String
+    Private _Gravando_Ticket As Boolean
+    Public Property Gravando_Ticket As Boolean
         Get
             Return _Gravando_Ticket
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Gravando_Ticket, value)
         End Set
     End Property
@@ -437,12 +437,12 @@ Public Class Movimento
         End Set
     End Property
 
-    Private _Invalido As String
-    Public Property Invalido As String
+    Private _Invalido As Boolean
+    Public Property Invalido As Boolean
         Get
             Return _Invalido
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Invalido, value)
         End Set
     End Property
@@ -577,12 +577,12 @@ Public Class Movimento
         End Set
     End Property
 
-    Private _NF_Manual_Fiscal As String
-    Public Property NF_Manual_Fiscal As String
+    Private _NF_Manual_Fiscal As Boolean
+    Public Property NF_Manual_Fiscal As Boolean
         Get
             Return _NF_Manual_Fiscal
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_NF_Manual_Fiscal, value)
         End Set
     End Property

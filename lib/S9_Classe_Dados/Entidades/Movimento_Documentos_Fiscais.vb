@@ -36,12 +36,12 @@ Public Class Movimento_Documentos_Fiscais
         End Set
     End Property
 
-    Private _Exportada As String
-    Public Property Exportada As String
+    Private _Exportada As Boolean
+    Public Property Exportada As Boolean
         Get
             Return _Exportada
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Exportada, value)
         End Set
     End Property

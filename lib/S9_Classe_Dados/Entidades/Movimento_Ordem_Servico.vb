@@ -126,12 +126,12 @@ Public Class Movimento_Ordem_Servico
         End Set
     End Property
 
-    Private _Fechada As String
-    Public Property Fechada As String
+    Private _Fechada As Boolean
+    Public Property Fechada As Boolean
         Get
             Return _Fechada
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Fechada, value)
         End Set
     End Property

@@ -67,12 +67,12 @@ Public Class Operacoes
         End Set
     End Property
 
-    Private _Dados_Importacao As String
-    Public Property Dados_Importacao As String
+    Private _Dados_Importacao As Boolean
+    Public Property Dados_Importacao As Boolean
         Get
             Return _Dados_Importacao
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Dados_Importacao, value)
         End Set
     End Property
@@ -207,32 +207,32 @@ Public Class Operacoes
         End Set
     End Property
 
-    Private _Importa_XML As String
-    Public Property Importa_XML As String
+    Private _Importa_XML As Boolean
+    Public Property Importa_XML As Boolean
         Get
             Return _Importa_XML
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Importa_XML, value)
         End Set
     End Property
 
-    Private _Impostos_Simples_Nacional As String
-    Public Property Impostos_Simples_Nacional As String
+    Private _Impostos_Simples_Nacional As Boolean
+    Public Property Impostos_Simples_Nacional As Boolean
         Get
             Return _Impostos_Simples_Nacional
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Impostos_Simples_Nacional, value)
         End Set
     End Property
 
-    Private _Lotes_Tela_Expedicao As String
-    Public Property Lotes_Tela_Expedicao As String
+    Private _Lotes_Tela_Expedicao As Boolean
+    Public Property Lotes_Tela_Expedicao As Boolean
         Get
             Return _Lotes_Tela_Expedicao
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Lotes_Tela_Expedicao, value)
         End Set
     End Property
@@ -287,12 +287,12 @@ Public Class Operacoes
         End Set
     End Property
 
-    Private _Movimenta_Dinheiro As String
-    Public Property Movimenta_Dinheiro As String
+    Private _Movimenta_Dinheiro As Boolean
+    Public Property Movimenta_Dinheiro As Boolean
         Get
             Return _Movimenta_Dinheiro
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Movimenta_Dinheiro, value)
         End Set
     End Property
@@ -307,22 +307,22 @@ Public Class Operacoes
         End Set
     End Property
 
-    Private _Movimento_Efetivado As String
-    Public Property Movimento_Efetivado As String
+    Private _Movimento_Efetivado As Boolean
+    Public Property Movimento_Efetivado As Boolean
         Get
             Return _Movimento_Efetivado
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Movimento_Efetivado, value)
         End Set
     End Property
 
-    Private _NF_Manual_Fiscal As String
-    Public Property NF_Manual_Fiscal As String
+    Private _NF_Manual_Fiscal As Boolean
+    Public Property NF_Manual_Fiscal As Boolean
         Get
             Return _NF_Manual_Fiscal
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_NF_Manual_Fiscal, value)
         End Set
     End Property
@@ -457,12 +457,12 @@ Public Class Operacoes
         End Set
     End Property
 
-    Private _Padrao_Cadastro_Filiais_Ticket As String
-    Public Property Padrao_Cadastro_Filiais_Ticket As String
+    Private _Padrao_Cadastro_Filiais_Ticket As Boolean
+    Public Property Padrao_Cadastro_Filiais_Ticket As Boolean
         Get
             Return _Padrao_Cadastro_Filiais_Ticket
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Padrao_Cadastro_Filiais_Ticket, value)
         End Set
     End Property
@@ -477,22 +477,22 @@ Public Class Operacoes
         End Set
     End Property
 
-    Private _S_Processa_Servico As String
-    Public Property S_Processa_Servico As String
+    Private _S_Processa_Servico As Boolean
+    Public Property S_Processa_Servico As Boolean
         Get
             Return _S_Processa_Servico
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_S_Processa_Servico, value)
         End Set
     End Property
 
-    Private _Series_Tela_Expedicao As String
-    Public Property Series_Tela_Expedicao As String
+    Private _Series_Tela_Expedicao As Boolean
+    Public Property Series_Tela_Expedicao As Boolean
         Get
             Return _Series_Tela_Expedicao
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Series_Tela_Expedicao, value)
         End Set
     End Property
@@ -507,12 +507,12 @@ Public Class Operacoes
         End Set
     End Property
 
-    Private _Ticket_Efetivado As String
-    Public Property Ticket_Efetivado As String
+    Private _Ticket_Efetivado As Boolean
+    Public Property Ticket_Efetivado As Boolean
         Get
             Return _Ticket_Efetivado
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Ticket_Efetivado, value)
         End Set
     End Property
@@ -527,12 +527,12 @@ Public Class Operacoes
         End Set
     End Property
 
-    Private _Tipo_E_Requisicao_Material As String
-    Public Property Tipo_E_Requisicao_Material As String
+    Private _Tipo_E_Requisicao_Material As Boolean
+    Public Property Tipo_E_Requisicao_Material As Boolean
         Get
             Return _Tipo_E_Requisicao_Material
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Tipo_E_Requisicao_Material, value)
         End Set
     End Property

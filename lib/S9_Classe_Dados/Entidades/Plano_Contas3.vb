@@ -66,12 +66,12 @@ Public Class Plano_Contas3
         End Set
     End Property
 
-    Private _Nao_Mostrar_Relatorio As String
-    Public Property Nao_Mostrar_Relatorio As String
+    Private _Nao_Mostrar_Relatorio As Boolean
+    Public Property Nao_Mostrar_Relatorio As Boolean
         Get
             Return _Nao_Mostrar_Relatorio
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Nao_Mostrar_Relatorio, value)
         End Set
     End Property

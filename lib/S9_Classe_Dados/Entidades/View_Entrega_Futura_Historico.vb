@@ -16,12 +16,12 @@ Public Class View_Entrega_Futura_Historico
         End Set
     End Property
 
-    Private _Concluido As String
-    Public Property Concluido As String
+    Private _Concluido As Boolean
+    Public Property Concluido As Boolean
         Get
             Return _Concluido
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Concluido, value)
         End Set
     End Property

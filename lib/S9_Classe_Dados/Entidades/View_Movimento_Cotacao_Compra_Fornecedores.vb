@@ -46,12 +46,12 @@ Public Class View_Movimento_Cotacao_Compra_Fornecedores
         End Set
     End Property
 
-    Private _Email_Enviado As String
-    Public Property Email_Enviado As String
+    Private _Email_Enviado As Boolean
+    Public Property Email_Enviado As Boolean
         Get
             Return _Email_Enviado
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Email_Enviado, value)
         End Set
     End Property

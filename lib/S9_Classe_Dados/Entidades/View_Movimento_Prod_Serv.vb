@@ -38,12 +38,12 @@ Public Class View_Movimento_Prod_Serv
         End Set
     End Property
 
-    Private _Efetivado_Financeiro As String
-    Public Property Efetivado_Financeiro As String
+    Private _Efetivado_Financeiro As Boolean
+    Public Property Efetivado_Financeiro As Boolean
         Get
             Return _Efetivado_Financeiro
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Efetivado_Financeiro, value)
         End Set
     End Property

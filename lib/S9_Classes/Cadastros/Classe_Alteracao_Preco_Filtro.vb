@@ -56,7 +56,7 @@ Public Class Classe_Alteracao_Preco_Filtro
             Dim Entrada = CStr(Ex_Enumeradores.Ler_Codigo(Tipos_Operacao.Entrada))
             Dim Da_Nota = From M In Movimentos
                           Join I In Itens On I.Ordem_Movimento Equals M.Ordem
-                          Where M.Entrada_Saida = Entrada AndAlso M.Documento = Nota AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso Not I.Linha_Excluida
+                          Where M.Entrada_Saida = Entrada AndAlso M.Documento = Nota AndAlso Not M.Apagado AndAlso Not I.Linha_Excluida
                           Select I.Ordem_Prod_Serv
             Consulta = Consulta.Where(Function(P) Da_Nota.Contains(P.Ordem))
         End If

@@ -97,7 +97,7 @@ Public Class Classe_Calculo_Preco_Venda_Completo
             Dim Ordens_Nota As New List(Of Integer)
             If Nota <> "" Then
                 Ordens_Nota = Contexto.Set(Of Movimento)().Where(Function(M) M.Entrada_Saida = Entrada AndAlso M.Documento = Nota AndAlso M.Ordem_Filial = Ordem_Filial AndAlso
-                                                                     (M.Apagado Is Nothing OrElse M.Apagado <> "S")).Select(Function(M) M.Ordem).ToList()
+                                                                     Not M.Apagado).Select(Function(M) M.Ordem).ToList()
                 Itens_Nota = Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking().Where(Function(I) Ordens_Nota.Contains(I.Ordem_Movimento) AndAlso Not I.Linha_Excluida).ToList()
                 Dim Da_Nota = Itens_Nota.Where(Function(I) I.Ordem_Prod_Serv.HasValue).Select(Function(I) I.Ordem_Prod_Serv.Value).Distinct().ToList()
                 Consulta = Consulta.Where(Function(P) Da_Nota.Contains(P.Ordem))

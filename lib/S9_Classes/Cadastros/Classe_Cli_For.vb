@@ -288,7 +288,7 @@ Public Class Classe_Cli_For
         If Ordem <> 0 Then
             Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
                 Ultima = Contexto.Set(Of Movimento)().AsNoTracking().
-                    Where(Function(M) M.Ordem_Cli_For = Ordem AndAlso M.Entrada_Saida = Saida AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S")).
+                    Where(Function(M) M.Ordem_Cli_For = Ordem AndAlso M.Entrada_Saida = Saida AndAlso Not M.Apagado).
                     OrderByDescending(Function(M) M.Data).ThenByDescending(Function(M) M.Ordem).FirstOrDefault()
             End Using
         End If

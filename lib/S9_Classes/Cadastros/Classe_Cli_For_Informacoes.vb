@@ -133,7 +133,7 @@ Public Class Classe_Cli_For_Informacoes
                 Dim Com_Fim = Data_Final_Movimento.HasValue, Fim = If(Data_Final_Movimento, Date.Today).Date.AddDays(1)
                 Using Contexto = Conectar()
                     _Movimentos = Contexto.Set(Of Movimento)().AsNoTracking().
-                        Where(Function(M) M.Ordem_Cli_For = Cli_For AndAlso (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
+                        Where(Function(M) M.Ordem_Cli_For = Cli_For AndAlso (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso Not M.Apagado AndAlso
                                           (Not Com_Inicio OrElse M.Data >= Inicio) AndAlso (Not Com_Fim OrElse M.Data < Fim)).
                         OrderByDescending(Function(M) M.Data).ThenByDescending(Function(M) M.Sequencia).ToList()
                 End Using

@@ -293,7 +293,7 @@ Public Class Classe_Contagem_Estoque
 
     ''' <summary>The items whose stock the adjustment changes: typed, with a difference and not marked not to correct ("N").</summary>
     Public Shared Function Itens_A_Acertar(Itens As IEnumerable(Of Contagem_Estoque_Itens)) As List(Of Contagem_Estoque_Itens)
-        Return Itens.Where(Function(I) I.Qtde_Digitada.HasValue AndAlso I.Qtde_Digitada.Value <> I.Qtde_Existente AndAlso Not String.Equals(I.Corrigir, "N", StringComparison.OrdinalIgnoreCase)).ToList()
+        Return Itens.Where(Function(I) I.Qtde_Digitada.HasValue AndAlso I.Qtde_Digitada.Value <> I.Qtde_Existente AndAlso I.Corrigir.GetValueOrDefault(True)).ToList()
     End Function
 
     ''' <summary>

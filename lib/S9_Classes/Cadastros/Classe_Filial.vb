@@ -196,7 +196,7 @@ Public Class Classe_Filial
             Dim Funcionario = Contexto.Set(Of Funcionarios)().AsNoTracking().FirstOrDefault(Function(F) F.Ordem = Ordem_Funcionario)
             If Filial Is Nothing OrElse Funcionario Is Nothing Then Return False
             Dim Regras = Contexto.Set(Of Funcionarios_Filiais)().AsNoTracking().Where(Function(F) F.Ordem_Funcionario = Ordem_Funcionario AndAlso F.Ordem_Filial = Ordem_Filial).ToList()
-            Return Acesso_Permitido(Filial.Inativo, Funcionario.Superusuario, Sim(Funcionario.Filial_Todas), Regras.Any(Function(R) Not R.Permitido), Regras.Any(Function(R) R.Permitido))
+            Return Acesso_Permitido(Filial.Inativo, Funcionario.Superusuario, Funcionario.Filial_Todas, Regras.Any(Function(R) Not R.Permitido), Regras.Any(Function(R) R.Permitido))
         End Using
     End Function
 
@@ -208,10 +208,6 @@ Public Class Classe_Filial
         Return Todas_Filiais OrElse Permitida
     End Function
 
-    Private Shared Function Sim(Valor As String) As Boolean
-        Dim Texto = If(Valor, "").Trim().ToUpperInvariant()
-        Return Texto = "S" OrElse Texto = "1" OrElse Texto = "TRUE" OrElse Texto = "T"
-    End Function
 #End Region
 
 #Region "Detalhes"

@@ -269,18 +269,13 @@ Public Class Classe_Operacoes
         Dim Repetido = Busca_Codigo_Repitido(Linha.Codigo)
         If Repetido <> "" Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Incorreto("Código", "O código já está em uso pela operação " & Repetido & ".")
 
-        Dim Erro = Erro_Movimentacao(_Operacao, Linha.Tipo, Sim(Linha.Movimenta_Dinheiro), Linha.Movimenta_Estoque <> 0)
+        Dim Erro = Erro_Movimentacao(_Operacao, Linha.Tipo, Linha.Movimenta_Dinheiro, Linha.Movimenta_Estoque <> 0)
         If Erro = "" Then Exit Sub
         Ocorreu_Erro_Saida_Financeiro = Erro = "Saida_Financeiro"
         Ocorreu_Erro_Saida_Estoque = Erro = "Saida_Estoque"
         Ocorreu_Erro_Entrada_Estoque = Erro = "Entrada_Estoque"
         Throw New S9_Excecao.Excecoes.Validacao.Campo_Incorreto("Tipo", If(Erro = "Saida_Financeiro", "Este tipo de operação não movimenta o financeiro.", "Este tipo de operação não movimenta o estoque."))
     End Sub
-
-    Private Shared Function Sim(Valor As String) As Boolean
-        Dim Texto = If(Valor, "").Trim().ToUpperInvariant()
-        Return Texto = "S" OrElse Texto = "1" OrElse Texto = "TRUE" OrElse Texto = "T"
-    End Function
 
     ''' <summary>
     ''' Which movement the type of operation may not make: a quote or a sale order (exit) moves

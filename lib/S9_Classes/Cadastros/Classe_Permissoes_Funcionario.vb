@@ -43,7 +43,7 @@ Public Class Classe_Permissoes_Funcionario
     ''' <summary>The folders of the permissions, one per screen.</summary>
     Public ReadOnly Property Pastas As List(Of Permissao)
         Get
-            Return Catalogo().Select(Function(C) C.Pasta).Distinct().OrderBy(Function(P) P).
+            Return Catalogo().Select(Function(C) C.Tela).Distinct().OrderBy(Function(P) P).
                 Select(Function(P) New Permissao With {.ID = P}).ToList()
         End Get
     End Property
@@ -72,10 +72,10 @@ Public Class Classe_Permissoes_Funcionario
             End Try
             For Each Propriedade In Tipo.GetProperties(BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.DeclaredOnly).Where(Function(P) P.PropertyType Is GetType(Boolean) AndAlso P.Name = P.Name.ToUpperInvariant())
                 If Itens.Any(Function(I) I.Tela = Tela AndAlso I.ID = Propriedade.Name) Then Continue For
-                Itens.Add(New Funcionarios_Conf With {.Tela = Tela, .Pasta = Tela, .ID = Propriedade.Name, .Template = ""})
+                Itens.Add(New Funcionarios_Conf With {.Tela = Tela, .ID = Propriedade.Name, .Template = ""})
             Next
         Next
-        _Catalogo = Itens.OrderBy(Function(I) I.Pasta).ThenBy(Function(I) I.ID).ToList()
+        _Catalogo = Itens.OrderBy(Function(I) I.Tela).ThenBy(Function(I) I.ID).ToList()
         Return _Catalogo
     End Function
 
@@ -88,9 +88,7 @@ Public Class Classe_Permissoes_Funcionario
         For Each Item In Catalogo()
             Dim Gravada = Gravadas.FirstOrDefault(Function(C) C.Tela = Item.Tela AndAlso String.Equals(C.ID, Item.ID, StringComparison.OrdinalIgnoreCase))
             If Gravada Is Nothing Then
-                Gravada = New Funcionarios_Conf With {.Tela = Item.Tela, .Pasta = Item.Pasta, .ID = Item.ID, .Template = "", .Ordem_Funcionario = Ordem_Funcionario}
-            ElseIf String.IsNullOrEmpty(Gravada.Pasta) Then
-                Gravada.Pasta = Item.Pasta
+                Gravada = New Funcionarios_Conf With {.Tela = Item.Tela, .ID = Item.ID, .Template = "", .Ordem_Funcionario = Ordem_Funcionario}
             End If
             Itens.Add(Gravada)
         Next
@@ -111,7 +109,7 @@ Public Class Classe_Permissoes_Funcionario
     ''' <summary>Shows in Lista_Filtrada the permissions of the folder ID.</summary>
     Public Sub Filtrar(ID As String)
         _Lista_Filtrada.Clear()
-        For Each Item In Lista.Cast(Of Funcionarios_Conf)().Where(Function(C) String.Equals(If(String.IsNullOrEmpty(C.Pasta), C.Tela, C.Pasta), ID, StringComparison.OrdinalIgnoreCase))
+        For Each Item In Lista.Cast(Of Funcionarios_Conf)().Where(Function(C) String.Equals(C.Tela, ID, StringComparison.OrdinalIgnoreCase))
             _Lista_Filtrada.Add(Item)
         Next
     End Sub

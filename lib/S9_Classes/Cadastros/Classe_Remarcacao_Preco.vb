@@ -260,7 +260,7 @@ Public Class Classe_Remarcacao_Preco
             Dim Entrada = CStr(Ex_Enumeradores.Ler_Codigo(Tipos_Operacao.Entrada))
             Dim Comprados = From M In Contexto.Set(Of Movimento)()
                             Join I In Contexto.Set(Of View_Movimento_Prod_Serv)() On I.Ordem_Movimento Equals M.Ordem
-                            Where M.Entrada_Saida = Entrada AndAlso M.Ordem_Cli_For = R.Ordem_Fornecedor AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso Not I.Linha_Excluida
+                            Where M.Entrada_Saida = Entrada AndAlso M.Ordem_Cli_For = R.Ordem_Fornecedor AndAlso Not M.Apagado AndAlso Not I.Linha_Excluida
                             Select I.Ordem_Prod_Serv
             Produtos = Produtos.Where(Function(P) Comprados.Contains(P.Ordem))
         End If

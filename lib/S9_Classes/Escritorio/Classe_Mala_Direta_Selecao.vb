@@ -333,7 +333,7 @@ Public Class Classe_Mala_Direta_Selecao
 
     ''' <summary>The customers and suppliers that pass the filters (those marked for no mailing never do).</summary>
     Private Function Filtrar_Clientes(Contexto As S9DbContext) As IQueryable(Of Cli_For)
-        Dim Clientes = Contexto.Set(Of Cli_For)().AsNoTracking().Where(Function(C) C.Sem_Mala_Direta Is Nothing OrElse C.Sem_Mala_Direta <> "S")
+        Dim Clientes = Contexto.Set(Of Cli_For)().AsNoTracking().Where(Function(C) Not C.Sem_Mala_Direta)
         Dim Filial = CInt(If(Detalhe_Filial.Valor_Salvar, 0))
         If Filial <> 0 Then Clientes = Clientes.Where(Function(C) C.Ordem_Filial = Filial)
         Dim Classe = CInt(If(Detalhe_Classe_Cli_For.Valor_Salvar, 0))
@@ -363,7 +363,7 @@ Public Class Classe_Mala_Direta_Selecao
         End If
 
         Dim Saida = CStr(Ex_Enumeradores.Ler_Codigo(Tipos_Operacao.Saida))
-        Dim Vendas = Contexto.Set(Of Movimento)().Where(Function(M) M.Entrada_Saida = Saida AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S"))
+        Dim Vendas = Contexto.Set(Of Movimento)().Where(Function(M) M.Entrada_Saida = Saida AndAlso Not M.Apagado)
         Select Case Compras
             Case Compras_Selecao.Sem_Compras
                 Dim Desde = Data_Sem_Compras.Value.Date

@@ -773,7 +773,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
             Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
                 Dim Recebido = Contexto.Set(Of Movimento)().FirstOrDefault(Function(M) M.Ordem = Ordem_Movimento)
                 If Recebido IsNot Nothing Then
-                    Recebido.Efetivado_Financeiro = True.ToString()
+                    Recebido.Efetivado_Financeiro = True
                     Recebido.Ordem_Funcionario_Checkout = 0
                     Contexto.SaveChanges()
                 End If

@@ -22,7 +22,7 @@ Public Class Classe_Configuracoes_Gerais_Ordem_Servico_Situacoes
         Get
             Dim Atual = If(Linha Is Nothing, 0, Linha.Ordem)
             If Lista Is Nothing Then Return True
-            Return Not Lista.Cast(Of Configuracoes_Ordem_Servico_Situacoes)().Any(Function(S) S.Ordem <> Atual AndAlso S.Concluida = "True")
+            Return Not Lista.Cast(Of Configuracoes_Ordem_Servico_Situacoes)().Any(Function(S) S.Ordem <> Atual AndAlso S.Concluida)
         End Get
     End Property
 

@@ -128,7 +128,7 @@ Namespace Outros.Correcao_Erros.Correcao_Consignacoes
                              Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
                              Join V In Contexto.Set(Of View_Movimento_Pesquisa)() On V.Ordem_Movimento Equals M.Ordem
                              Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
-                             Where Not I.Linha_Excluida AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso M.Ordem_Cli_For = Cli_For AndAlso I.Ordem_Prod_Serv IsNot Nothing
+                             Where Not I.Linha_Excluida AndAlso Not M.Apagado AndAlso M.Ordem_Cli_For = Cli_For AndAlso I.Ordem_Prod_Serv IsNot Nothing
                              Select M.Sequencia, M.Data, M.Entrada_Saida, Tipo_Da_Operacao = O.Tipo, I.Ordem_Prod_Serv, I.Ordem_Cor, I.Ordem_Tamanho, I.Ordem_Edicao,
                                     I.Codigo, I.Nome, I.Quantidade, I.Preco_Unitario).ToList()
                 Dim Movimentos = Lidos.Select(Function(L) (L:=L, Tipo:=Classe_Consignacoes_Relatorios.Tipo_Movimento(Lado, L.Entrada_Saida, L.Tipo_Da_Operacao))).ToList()

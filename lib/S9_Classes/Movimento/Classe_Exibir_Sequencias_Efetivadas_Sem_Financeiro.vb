@@ -22,7 +22,7 @@ Public Class Classe_Exibir_Sequencias_Efetivadas_Sem_Financeiro
         Dim Ordens = Lista.Select(Function(S) S.Ordem).ToList()
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
             For Each Linha_Movimento In Contexto.Set(Of Movimento)().Where(Function(M) Ordens.Contains(M.Ordem)).ToList()
-                Linha_Movimento.Efetivado_Financeiro = "False"
+                Linha_Movimento.Efetivado_Financeiro = False
             Next
             Contexto.SaveChanges()
         End Using

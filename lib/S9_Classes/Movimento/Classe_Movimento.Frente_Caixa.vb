@@ -226,11 +226,11 @@ Partial Public Class Classe_Movimento
             Dim Formas = Controlador_Formas_Recebimento_Pagamento
             If Formas.Linha IsNot Nothing Then
                 Formas.Linha.Ordem_Movimento = Linha.Ordem
-                Formas.Gravar_Linha(Marcado(Linha.Efetivando_Financeiro) OrElse Marcado(Linha.Efetivado_Financeiro))
+                Formas.Gravar_Linha(Marcado(Linha.Efetivando_Financeiro) OrElse Linha.Efetivado_Financeiro)
                 Linha.Ordem_Financeiro = Formas.Ordem_Financeiro
                 Formas.Ocorreu_Alteracao = False
             End If
-            If Marcado(Linha.Efetivando_Financeiro) Then Linha.Efetivado_Financeiro = True.ToString()
+            If Marcado(Linha.Efetivando_Financeiro) Then Linha.Efetivado_Financeiro = True
         End If
         Linha.Efetivando_Estoque = 0
         Linha.Efetivando_Financeiro = False.ToString()

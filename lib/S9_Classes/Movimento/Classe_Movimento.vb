@@ -844,8 +844,7 @@ Public MustInherit Class Classe_Movimento
 
     Private Sub Verifica_Movimento_Nao_Efetivado()
         If Linha Is Nothing Then Exit Sub
-        Dim Financeiro = If(String.IsNullOrEmpty(Linha.Efetivado_Financeiro), "False", Linha.Efetivado_Financeiro)
-        If Linha.Efetivado_Estoque.GetValueOrDefault OrElse CBool(Financeiro) Then
+        If Linha.Efetivado_Estoque.GetValueOrDefault OrElse Linha.Efetivado_Financeiro Then
             Throw New S9_Excecao.Excecoes.Movimento.Movimentacao_Ja_Efetivada("A " & Entrada_Saida_Minusculo & " já foi efetivada; os itens não podem ser alterados.")
         End If
     End Sub
@@ -1121,7 +1120,7 @@ Public MustInherit Class Classe_Movimento
     Public Function Copia_Item(Origem As Movimento_Item, Optional Manter_Estoque_Efetivado As Boolean = False) As Movimento_Item
         Dim Novo = Controlador_Itens.Instanciar_Linha()
         JaltaRio_Funcoes.Objetos.Transfere_Dados(Origem.Linha_Banco_Dados, Novo.Linha_Banco_Dados, {"Ordem", "Ordem_Movimento", "Numero_Linha", "Linha_Excluida"}, Nothing, True)
-        If Not Manter_Estoque_Efetivado Then Novo.Linha_Banco_Dados.Estoque_Efetivado = 0 : Novo.Linha_Banco_Dados.Efetivado_Financeiro = False.ToString()
+        If Not Manter_Estoque_Efetivado Then Novo.Linha_Banco_Dados.Estoque_Efetivado = 0 : Novo.Linha_Banco_Dados.Efetivado_Financeiro = False
         Novo.Controlador_Movimento_Item = Controlador_Itens
         Return Novo
     End Function

@@ -165,7 +165,7 @@ Public Class Classe_Movimento_Cotacao_Compra
         End Using
         Controlador_Cotacao_Fornecedores.Lista.Add(New View_Movimento_Cotacao_Compra_Fornecedores With {
             .Ordem_Fornecedor = Ordem_Fornecedor, .Cli_For_Codigo = CStr(Codigo_Fornecedor), .Cli_For_Nome = Nome_Fornecedor,
-            .Cli_For_Fone_1 = Fone1, .Cli_For_Fone_2 = Fone2, .Cli_For_Email = If(Email, ""), .Email_Enviado = "N"})
+            .Cli_For_Fone_1 = Fone1, .Cli_For_Fone_2 = Fone2, .Cli_For_Email = If(Email, ""), .Email_Enviado = False})
     End Sub
 
     ''' <summary>Takes the suppliers given out of the quotation (deleted with the next Gravar).</summary>

@@ -68,7 +68,7 @@ Public Class Classe_Movimento_Cotacao_Compra_Enviar_Email
                 End Using
             Next
         End Using
-        Fornecedor.Email_Enviado = "S"
+        Fornecedor.Email_Enviado = True
     End Sub
 
 End Class

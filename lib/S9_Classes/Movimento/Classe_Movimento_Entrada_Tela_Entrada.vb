@@ -221,12 +221,11 @@ Public Class Classe_Movimento_Entrada_Tela_Entrada
     ''' </summary>
     Public Shared Function Gera_Conta(Controlador As Classe_Movimento) As Task
         If Controlador Is Nothing OrElse Controlador.Linha Is Nothing OrElse Controlador.Linha.Ordem = 0 Then Return Task.CompletedTask
-        Dim Efetivado = If(String.IsNullOrEmpty(Controlador.Linha.Efetivado_Financeiro), "False", Controlador.Linha.Efetivado_Financeiro)
-        If CBool(Efetivado) Then Return Task.CompletedTask
+        If Controlador.Linha.Efetivado_Financeiro Then Return Task.CompletedTask
         Controlador.Controlador_Formas_Recebimento_Pagamento.Linha.Ordem_Movimento = Controlador.Linha.Ordem
         Controlador.Controlador_Formas_Recebimento_Pagamento.Gravar_Linha()
         Controlador.Linha.Ordem_Financeiro = Controlador.Controlador_Formas_Recebimento_Pagamento.Ordem_Financeiro
-        Controlador.Linha.Efetivado_Financeiro = "True"
+        Controlador.Linha.Efetivado_Financeiro = True
         Controlador.Gravar_Linha()
         Return Task.CompletedTask
     End Function

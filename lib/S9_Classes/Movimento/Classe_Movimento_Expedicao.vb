@@ -53,7 +53,7 @@ Public Class Classe_Movimento_Expedicao
     Public ReadOnly Property Exige_Serie As Boolean
         Get
             Dim Operacao = Operacao_Movimento()
-            Return Operacao IsNot Nothing AndAlso Sim(Operacao.Series_Tela_Expedicao)
+            Return Operacao IsNot Nothing AndAlso Operacao.Series_Tela_Expedicao
         End Get
     End Property
 
@@ -61,17 +61,13 @@ Public Class Classe_Movimento_Expedicao
     Public ReadOnly Property Exige_Lote As Boolean
         Get
             Dim Operacao = Operacao_Movimento()
-            Return Operacao IsNot Nothing AndAlso Sim(Operacao.Lotes_Tela_Expedicao)
+            Return Operacao IsNot Nothing AndAlso Operacao.Lotes_Tela_Expedicao
         End Get
     End Property
 
     Private Function Operacao_Movimento() As Operacoes
         If _Controlador_Movimento.Linha Is Nothing OrElse _Controlador_Movimento.Controlador_Operacoes Is Nothing Then Return Nothing
         Return _Controlador_Movimento.Controlador_Operacoes.Linha
-    End Function
-
-    Private Shared Function Sim(Valor As String) As Boolean
-        Return String.Equals(Valor, Boolean.TrueString, StringComparison.OrdinalIgnoreCase) OrElse Valor = "S" OrElse Valor = "1"
     End Function
 
     ''' <summary>The items of the sale shown (its products, those whose code or name holds the text typed).</summary>

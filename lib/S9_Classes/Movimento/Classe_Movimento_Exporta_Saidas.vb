@@ -124,7 +124,7 @@ Public Class Classe_Movimento_Exporta_Saidas
         If Filial = 0 Then Throw New Campo_Obrigatorio_Branco("Filial", "Informe a filial.")
         If String.IsNullOrWhiteSpace(Caminho_Exportacao) Then Throw New Campo_Obrigatorio_Branco("Caminho_Exportacao", "Informe a pasta da exportação.")
         Dim Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Saida))
-        Dim Consulta = Movimentos.Where(Function(M) M.Entrada_Saida = Saida AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso M.Ordem_Filial = Filial AndAlso
+        Dim Consulta = Movimentos.Where(Function(M) M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso M.Ordem_Filial = Filial AndAlso
                                             (Operacao = 0 OrElse Pesquisas.Any(Function(V) V.Ordem_Movimento = M.Ordem AndAlso V.Ordem_Operacao = Operacao)))
         If Selecao = Tipos_Selecao.Sequencia Then
             Dim Inicial = If(Seq_Inicial, 0), Final = If(Seq_Final, Integer.MaxValue)

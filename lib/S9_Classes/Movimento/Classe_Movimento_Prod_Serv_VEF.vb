@@ -114,7 +114,7 @@ Public Class Classe_Movimento_Prod_Serv_VEF
                           Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
                           Join I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking() On I.Ordem_Movimento Equals M.Ordem
                           Join C In Contexto.Set(Of Cli_For)() On C.Ordem Equals M.Ordem_Cli_For
-                          Where O.Tipo = Tipo_VEF AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso Not I.Linha_Excluida AndAlso
+                          Where O.Tipo = Tipo_VEF AndAlso Not M.Apagado AndAlso Not I.Linha_Excluida AndAlso
                                 (M.Situacao_VEF Is Nothing OrElse (M.Situacao_VEF <> Concluido AndAlso M.Situacao_VEF <> Cancelado)) AndAlso
                                 (Ordem_Filial = 0 OrElse M.Ordem_Filial = Ordem_Filial) AndAlso (Codigo_Cliente = "" OrElse C.Codigo = Codigo_Cliente) AndAlso
                                 (Sequencia = 0 OrElse M.Sequencia = Sequencia) AndAlso M.Data >= Inicio AndAlso M.Data <= Fim

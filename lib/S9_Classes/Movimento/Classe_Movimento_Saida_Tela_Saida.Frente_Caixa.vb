@@ -15,7 +15,7 @@ Partial Public Class Classe_Movimento_Saida_Tela_Saida
     ''' </summary>
     Public Sub Gravar_Linhas_Base_Offline()
         If Not Ambiente.Banco_Dados.Base_OffLine OrElse Linha Is Nothing OrElse Linha.Ordem = 0 Then Exit Sub
-        Linha.Alteracoes_Offline = True.ToString()
+        Linha.Alteracoes_Offline = True
         Gravar()
     End Sub
 

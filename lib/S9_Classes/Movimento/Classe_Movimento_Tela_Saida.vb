@@ -9,16 +9,10 @@ Public Class Classe_Movimento_Tela_Saida
     ''' </summary>
     Public Shared Async Function Desefetivar(Controlador As Classe_Movimento, Tela As Object) As Task
         If Controlador Is Nothing OrElse Controlador.Linha Is Nothing OrElse Controlador.Linha.Ordem = 0 Then Exit Function
-        If Not Controlador.Linha.Efetivado_Estoque.GetValueOrDefault() AndAlso Not Financeiro_Efetivado(Controlador.Linha.Efetivado_Financeiro) Then Exit Function
-        Controlador.Linha.Efetivado_Financeiro = "False"
+        If Not Controlador.Linha.Efetivado_Estoque.GetValueOrDefault() AndAlso Not Controlador.Linha.Efetivado_Financeiro Then Exit Function
+        Controlador.Linha.Efetivado_Financeiro = False
         ' A failed write is told to the screen by the movement's Gravacao_Concluida.
         Await Controlador.Efetiva_Estoque(True, False)
-    End Function
-
-    ''' <summary>Whether the movement's financial flag (a Boolean kept as text) says effected.</summary>
-    Public Shared Function Financeiro_Efetivado(Valor As String) As Boolean
-        Dim Efetivado As Boolean
-        Return Boolean.TryParse(Valor, Efetivado) AndAlso Efetivado
     End Function
 
 End Class

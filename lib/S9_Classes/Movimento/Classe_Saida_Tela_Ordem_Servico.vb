@@ -39,7 +39,7 @@ Public Class Classe_Saida_Tela_Ordem_Servico
         If String.IsNullOrWhiteSpace(Texto) Then Return False
         Dim Valor = Texto.Trim
         Dim Atual = If(Linha Is Nothing, 0, Linha.Ordem)
-        Dim Abertas = Contexto_Lista.Set(Of Movimento_Ordem_Servico)().Where(Function(O) O.Ordem_Movimento <> Atual AndAlso (O.Fechada Is Nothing OrElse O.Fechada <> "S"))
+        Dim Abertas = Contexto_Lista.Set(Of Movimento_Ordem_Servico)().Where(Function(O) O.Ordem_Movimento <> Atual AndAlso Not O.Fechada)
         Select Case Detalhe
             Case Detalhes_OS.Detalhe_1 : Return Abertas.Any(Function(O) O.Detalhe_1 = Valor)
             Case Detalhes_OS.Detalhe_2 : Return Abertas.Any(Function(O) O.Detalhe_2 = Valor)
@@ -176,13 +176,13 @@ Public Class Classe_Saida_Tela_Ordem_Servico
 
     ''' <summary>Closes the order and writes it.</summary>
     Public Sub Fechar_OS()
-        Controlador_Movimento_Ordem_Servico.Linha.Fechada = "S"
+        Controlador_Movimento_Ordem_Servico.Linha.Fechada = True
         Gravar_Linha()
     End Sub
 
     ''' <summary>Opens a closed order again and writes it.</summary>
     Public Sub Reabrir_OS()
-        Controlador_Movimento_Ordem_Servico.Linha.Fechada = "N"
+        Controlador_Movimento_Ordem_Servico.Linha.Fechada = False
         Gravar_Linha()
     End Sub
 

@@ -36,8 +36,8 @@ Public Class Verificador_Saidas_Em_Aberto
         Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             Return Contexto.Set(Of Movimento)().AsNoTracking().
                 Where(Function(M) M.Ordem_Filial = Ordem_Filial AndAlso M.Entrada_Saida = Saida AndAlso
-                                  (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
-                                  (M.Efetivado_Financeiro Is Nothing OrElse M.Efetivado_Financeiro <> "True")).
+                                  Not M.Apagado AndAlso
+                                  Not M.Efetivado_Financeiro).
                 OrderBy(Function(M) M.Sequencia).ToList()
         End Using
     End Function

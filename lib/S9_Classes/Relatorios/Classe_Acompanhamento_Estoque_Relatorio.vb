@@ -152,7 +152,7 @@ Public Class Classe_Acompanhamento_Estoque_Relatorio
                                  Join V In Contexto.Set(Of View_Movimento_Pesquisa)() On V.Ordem_Movimento Equals M.Ordem
                                  Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
                                  Join P In Contexto.Set(Of Prod_Serv)() On I.Ordem_Prod_Serv Equals CType(P.Ordem, Integer?)
-                                 Where I.Estoque_Efetivado <> 0 AndAlso Not I.Linha_Excluida AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
+                                 Where I.Estoque_Efetivado <> 0 AndAlso Not I.Linha_Excluida AndAlso Not M.Apagado AndAlso
                                        M.Ordem_Filial = Filial AndAlso M.Data < Depois_Fim AndAlso Tipos.Contains(O.Tipo) AndAlso
                                        (Terceiro = 0 OrElse M.Ordem_Cli_For = Terceiro) AndAlso (Produto = 0 OrElse P.Ordem = Produto) AndAlso
                                        (Fabricante = 0 OrElse P.Ordem_Fabricante = Fabricante) AndAlso (Classe = 0 OrElse P.Ordem_Classe = Classe) AndAlso

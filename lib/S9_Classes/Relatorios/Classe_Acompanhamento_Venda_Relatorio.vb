@@ -107,7 +107,7 @@ Public Class Classe_Acompanhamento_Venda_Relatorio
                 Dim Itens = (From I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking()
                              Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
                              Join P In Contexto.Set(Of Prod_Serv)() On I.Ordem_Prod_Serv Equals CType(P.Ordem, Integer?)
-                             Where M.Entrada_Saida = Saida AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso Not I.Linha_Excluida AndAlso
+                             Where M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso Not I.Linha_Excluida AndAlso
                                    M.Ordem_Filial = Filial AndAlso M.Data >= Inicio AndAlso M.Data < Fim AndAlso
                                    (Com_Servicos OrElse P.Tipo <> Servico) AndAlso
                                    (Cliente = 0 OrElse M.Ordem_Cli_For = Cliente) AndAlso (Vendedor = 0 OrElse M.Ordem_Vendedor1 = Vendedor) AndAlso

@@ -60,7 +60,7 @@ Public Class Classe_Cadastros_Geral_Relatorio
                               Join M In Contexto.Set(Of Movimento)() On D.Ordem_Movimento Equals M.Ordem
                               Group Join F In Contexto.Set(Of Cli_For)() On M.Ordem_Cli_For Equals F.Ordem Into Clientes = Group
                               From F In Clientes.DefaultIfEmpty()
-                              Where Not D.Documento_Cancelado AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S")
+                              Where Not D.Documento_Cancelado AndAlso Not M.Apagado
                               Select New Linha_Cadastro_Geral With {.Codigo = D.Numero, .Nome = F.Nome, .Descricao = D.Descricao_Modelo_Fiscal,
                                                                    .Data = D.Data_Emissao, .Valor = M.Preco_Final_Somado}).ToList()
                 Case Tipo_Relatorios.Pesquisa1
@@ -114,7 +114,7 @@ Public Class Classe_Cadastros_Geral_Relatorio
                 Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
                 Group Join F In Contexto.Set(Of Cli_For)() On M.Ordem_Cli_For Equals F.Ordem Into Clientes = Group
                 From F In Clientes.DefaultIfEmpty()
-                Where M.Entrada_Saida = Saida AndAlso Codigos.Contains(O.Tipo) AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso Not V.Desefetivado AndAlso
+                Where M.Entrada_Saida = Saida AndAlso Codigos.Contains(O.Tipo) AndAlso Not M.Apagado AndAlso Not V.Desefetivado AndAlso
                       (Not Com_Observacao OrElse (M.Observacao IsNot Nothing AndAlso M.Observacao <> "")) AndAlso (Not Nao_Vendidas OrElse Not V.Estoque_Efetivado)
                 Select New Linha_Cadastro_Geral With {.Codigo = M.Sequencia.ToString(), .Nome = F.Nome, .Descricao = If(Com_Observacao, M.Observacao, O.Nome),
                                                      .Data = M.Data, .Valor = M.Preco_Final_Somado}).ToList()

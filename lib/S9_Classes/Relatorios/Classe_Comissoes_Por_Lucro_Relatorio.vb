@@ -71,7 +71,7 @@ Public Class Classe_Comissoes_Por_Lucro_Relatorio
                          Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
                          Join V In Contexto.Set(Of View_Movimento_Pesquisa)() On V.Ordem_Movimento Equals M.Ordem
                          Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
-                         Where M.Entrada_Saida = Saida AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso O.Movimenta_Comissao <> 0 AndAlso Not I.Linha_Excluida AndAlso
+                         Where M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso O.Movimenta_Comissao <> 0 AndAlso Not I.Linha_Excluida AndAlso
                                M.Ordem_Filial = Filial AndAlso M.Data >= Inicio AndAlso M.Data < Fim AndAlso M.Ordem_Vendedor1 <> 0 AndAlso
                                (Vendedor = 0 OrElse M.Ordem_Vendedor1 = Vendedor)
                          Select M.Ordem, M.Sequencia, M.Data, M.Ordem_Cli_For, M.Ordem_Vendedor1, I.Quantidade, I.Preco_Total_Com_Desconto,

@@ -156,7 +156,7 @@ Public Class Classe_Comissoes_Por_Venda_Relatorio
                 Dim Vendas = (From M In Contexto.Set(Of Movimento)().AsNoTracking()
                               Join V In Contexto.Set(Of View_Movimento_Pesquisa)() On V.Ordem_Movimento Equals M.Ordem
                               Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
-                              Where M.Entrada_Saida = Saida AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso O.Movimenta_Comissao <> 0 AndAlso
+                              Where M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso O.Movimenta_Comissao <> 0 AndAlso
                                     M.Ordem_Filial = Filial AndAlso M.Data >= Inicio AndAlso M.Data < Fim AndAlso
                                     (Vendedor = 0 OrElse M.Ordem_Vendedor1 = Vendedor OrElse M.Ordem_Vendedor2 = Vendedor) AndAlso
                                     (Comissionado = 0 OrElse M.Ordem_Comissionado = Comissionado)

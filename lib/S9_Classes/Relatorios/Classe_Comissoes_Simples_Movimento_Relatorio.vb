@@ -81,7 +81,7 @@ Public Class Classe_Comissoes_Simples_Movimento_Relatorio
                              Join V In Contexto.Set(Of View_Movimento_Pesquisa)() On V.Ordem_Movimento Equals M.Ordem
                              Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
                              Join P In Contexto.Set(Of Prod_Serv)() On I.Ordem_Prod_Serv Equals CType(P.Ordem, Integer?)
-                             Where M.Entrada_Saida = Saida AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso O.Movimenta_Comissao <> 0 AndAlso Not I.Linha_Excluida AndAlso
+                             Where M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso O.Movimenta_Comissao <> 0 AndAlso Not I.Linha_Excluida AndAlso
                                    (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso M.Data >= Inicio AndAlso M.Data < Fim AndAlso
                                    (Vendedor = 0 OrElse M.Ordem_Vendedor1 = Vendedor OrElse M.Ordem_Vendedor2 = Vendedor) AndAlso
                                    (Comissionado = 0 OrElse M.Ordem_Comissionado = Comissionado) AndAlso

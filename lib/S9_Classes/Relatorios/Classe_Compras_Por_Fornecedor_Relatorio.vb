@@ -71,7 +71,7 @@ Public Class Classe_Compras_Por_Fornecedor_Relatorio
                 Dim Itens = Contexto.Set(Of View_Movimento_Prod_Serv)()
                 Dim Compras = (From M In Contexto.Set(Of Movimento)().AsNoTracking()
                                Join C In Contexto.Set(Of Cli_For)() On M.Ordem_Cli_For Equals C.Ordem
-                               Where M.Entrada_Saida = Entrada AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
+                               Where M.Entrada_Saida = Entrada AndAlso Not M.Apagado AndAlso
                                      M.Data >= Inicio AndAlso M.Data < Fim AndAlso
                                      (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso (Fornecedor = 0 OrElse M.Ordem_Cli_For = Fornecedor) AndAlso
                                      (Not Por_Produto OrElse Itens.Any(Function(I) I.Ordem_Movimento = M.Ordem AndAlso Not I.Linha_Excluida AndAlso

@@ -213,7 +213,7 @@ Public Class Classe_Consignacoes_Relatorios
                              Join P In Contexto.Set(Of Prod_Serv)() On I.Ordem_Prod_Serv Equals CType(P.Ordem, Integer?)
                              Group Join C In Contexto.Set(Of Cli_For)() On M.Ordem_Cli_For Equals C.Ordem Into Pessoas = Group
                              From C In Pessoas.DefaultIfEmpty()
-                             Where Not I.Linha_Excluida AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso M.Ordem_Filial = Filial AndAlso Tipos.Contains(O.Tipo) AndAlso
+                             Where Not I.Linha_Excluida AndAlso Not M.Apagado AndAlso M.Ordem_Filial = Filial AndAlso Tipos.Contains(O.Tipo) AndAlso
                                    (Cli_For = 0 OrElse M.Ordem_Cli_For = Cli_For) AndAlso (Produto = 0 OrElse P.Ordem = Produto) AndAlso
                                    (Tipo_Codigo = "" OrElse P.Tipo = Tipo_Codigo) AndAlso (Fabricante = 0 OrElse P.Ordem_Fabricante = Fabricante) AndAlso
                                    (Classe = 0 OrElse P.Ordem_Classe = Classe) AndAlso (Subclasse = 0 OrElse P.Ordem_Subclasse = Subclasse) AndAlso

@@ -50,7 +50,7 @@ Public Class Classe_Estatistica_Orcamento_Relatorio
                               Join C In Contexto.Set(Of Cli_For)().AsNoTracking() On M.Ordem_Cli_For Equals C.Ordem
                               Group Join F In Contexto.Set(Of Funcionarios)().AsNoTracking() On M.Ordem_Vendedor1 Equals F.Ordem Into Vendedores = Group
                               From F In Vendedores.DefaultIfEmpty()
-                              Where V.Tipo = Orcamento AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso M.Data >= Inicio AndAlso M.Data < Fim AndAlso
+                              Where V.Tipo = Orcamento AndAlso Not M.Apagado AndAlso M.Data >= Inicio AndAlso M.Data < Fim AndAlso
                                     (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso (Vendedor = 0 OrElse M.Ordem_Vendedor1 = Vendedor) AndAlso
                                     (Classe = 0 OrElse C.Ordem_Classe = Classe)
                               Order By M.Data, M.Sequencia

@@ -85,7 +85,7 @@ Public Class Classe_Estoque_Analitico_Relatorio
         Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Somas = (From I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking()
                          Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
-                         Where I.Estoque_Efetivado <> 0 AndAlso Not I.Linha_Excluida AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
+                         Where I.Estoque_Efetivado <> 0 AndAlso Not I.Linha_Excluida AndAlso Not M.Apagado AndAlso
                                M.Ordem_Filial = Filial AndAlso M.Data < Fim AndAlso (Produto = 0 OrElse I.Ordem_Prod_Serv = Produto)
                          Group By Ordem_Prod_Serv = I.Ordem_Prod_Serv, Mes = If(M.Data < Inicio, 0, M.Data.Value.Month), E_Entrada = (M.Entrada_Saida = Entrada)
                          Into Quantidade = Sum(I.Quantidade)).ToList()

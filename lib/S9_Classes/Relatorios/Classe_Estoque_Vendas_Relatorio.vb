@@ -119,7 +119,7 @@ Public Class Classe_Estoque_Vendas_Relatorio
                                  M.Entrada_Saida, M.Apagado, M.Data).ToList()
         Dim Estoque = Do_Periodo.Where(Function(X) X.Estoque_Efetivado <> 0).
             ToLookup(Function(X) Tuple.Create(X.Produto, X.Ordem_Cor, X.Ordem_Tamanho), Function(X) If(X.Entrada_Saida = Entrada, X.Quantidade, -X.Quantidade))
-        Dim Vendas = Do_Periodo.Where(Function(X) X.Entrada_Saida = Saida AndAlso (X.Apagado Is Nothing OrElse X.Apagado <> "S") AndAlso X.Data >= Inicio AndAlso X.Data < Fim).
+        Dim Vendas = Do_Periodo.Where(Function(X) X.Entrada_Saida = Saida AndAlso Not X.Apagado AndAlso X.Data >= Inicio AndAlso X.Data < Fim).
             ToLookup(Function(X) Tuple.Create(X.Produto, X.Ordem_Cor, X.Ordem_Tamanho), Function(X) X.Quantidade)
 
         Dim Tabela As New DataTable("Estoque_Vendas_Grade")

@@ -265,7 +265,7 @@ Public Class Classe_Financeiro_Diario_Relatorio
             Dim Lidos = (From M In Contexto.Set(Of Movimento)().AsNoTracking()
                          Join V In Contexto.Set(Of View_Movimento_Pesquisa)() On V.Ordem_Movimento Equals M.Ordem
                          Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
-                         Where M.Ordem_Filial = Filial AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
+                         Where M.Ordem_Filial = Filial AndAlso Not M.Apagado AndAlso
                                (Com_Anterior OrElse M.Data >= Inicio) AndAlso M.Data < Fim AndAlso Codigos.Contains(O.Tipo) AndAlso
                                (Not Pendencias OrElse Not V.Financeiro_Efetivado)
                          Select M.Data, M.Entrada_Saida, O.Tipo, M.Preco_Final_Somado).ToList()

@@ -226,7 +226,7 @@ Public Class Classe_Inventario_Relatorio
                         Dim Retroativo = Ate.HasValue, Limite = If(Ate, Date.Today).Date.AddDays(1)
                         Compras = (From I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking()
                                    Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
-                                   Where M.Entrada_Saida = Entrada AndAlso M.Ordem_Filial = Filial AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
+                                   Where M.Entrada_Saida = Entrada AndAlso M.Ordem_Filial = Filial AndAlso Not M.Apagado AndAlso
                                          Not I.Linha_Excluida AndAlso I.Ordem_Prod_Serv.HasValue AndAlso (Not Retroativo OrElse M.Data < Limite)
                                    Select New Linha_Ultima_Compra With {.Ordem_Prod_Serv = I.Ordem_Prod_Serv.Value, .Produto = I.Nome, .Data = M.Data,
                                                                         .Sequencia = M.Sequencia, .Quantidade = I.Quantidade, .Preco_Unitario = I.Preco_Unitario}).ToList()

@@ -134,7 +134,7 @@ Public Class Classe_Lucratividade_Venda_Relatorio
                              From C In Clientes.DefaultIfEmpty()
                              Group Join V In Contexto.Set(Of Funcionarios)() On M.Ordem_Vendedor1 Equals V.Ordem Into Vendedores = Group
                              From V In Vendedores.DefaultIfEmpty()
-                             Where M.Entrada_Saida = Saida AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso Not I.Linha_Excluida AndAlso
+                             Where M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso Not I.Linha_Excluida AndAlso
                                    M.Ordem_Filial = Filial AndAlso (Vendedor = 0 OrElse M.Ordem_Vendedor1 = Vendedor) AndAlso (Cliente = 0 OrElse M.Ordem_Cli_For = Cliente) AndAlso
                                    ((Por_Data AndAlso M.Data >= Inicio AndAlso M.Data < Fim) OrElse (Not Por_Data AndAlso M.Sequencia >= Seq_Inicial AndAlso M.Sequencia <= Seq_Final))
                              Select M.Data, M.Sequencia, Codigo_Cliente = C.Codigo, Nome_Cliente = C.Nome, Apelido = V.Apelido, I.Codigo, I.Nome,

@@ -172,7 +172,7 @@ Public Class Classe_Meta_Venda_Relatorio
                 Dim Metas = Contexto.Set(Of View_Meta_Funcionarios)().AsNoTracking().
                     Where(Function(M) M.Ordem_Meta = Ordem_Meta AndAlso (Vendedor = 0 OrElse M.Ordem_Funcionario = Vendedor)).ToList()
                 Dim Vendas = Contexto.Set(Of Movimento)().AsNoTracking().
-                    Where(Function(M) M.Entrada_Saida = Saida AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso M.Ordem_Filial = Filial AndAlso
+                    Where(Function(M) M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso M.Ordem_Filial = Filial AndAlso
                                       M.Data >= De AndAlso M.Data < Ate).
                     GroupBy(Function(M) M.Ordem_Vendedor1).Select(Function(G) New With {.Vendedor = G.Key, .Total = G.Sum(Function(M) M.Preco_Final_Somado)}).
                     ToDictionary(Function(X) X.Vendedor, Function(X) X.Total)

@@ -55,7 +55,7 @@ Public Class Classe_Movimentacao_Lote_Relatorio
                          Group Join C In Contexto.Set(Of Cli_For)() On M.Ordem_Cli_For Equals C.Ordem Into Pessoas = Group
                          From C In Pessoas.DefaultIfEmpty()
                          Where L.Ordem_Prod_Serv = Produto AndAlso L.Ordem_Prod_Serv_Lote = Lote AndAlso L.Estoque_Efetivado <> 0 AndAlso
-                               (M.Apagado Is Nothing OrElse M.Apagado <> "S")
+                               Not M.Apagado
                          Select New With {M.Data, M.Sequencia, M.Entrada_Saida, .Nome = If(C Is Nothing, "", C.Nome), L.Quantidade_Itens}).ToList()
             Lista = Com_Saldo(Lidos.Select(Function(L) New Linha_Movimentacao_Lote With {.Data = L.Data, .Sequencia = L.Sequencia, .Cli_For = L.Nome,
                                                                                           .Tipo = If(L.Entrada_Saida = Entrada, "Entrada", "Saída"),

@@ -392,7 +392,7 @@ Public Class Classe_Movimentacao_Por_Operacao_Relatorio
                                  Join P In Contexto.Set(Of Prod_Serv)() On I.Ordem_Prod_Serv Equals P.Ordem
                                  Group Join C In Contexto.Set(Of Cli_For)() On M.Ordem_Cli_For Equals C.Ordem Into Pessoas = Group
                                  From C In Pessoas.DefaultIfEmpty()
-                                 Where Not I.Linha_Excluida AndAlso M.Ordem_Filial = Filial AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
+                                 Where Not I.Linha_Excluida AndAlso M.Ordem_Filial = Filial AndAlso Not M.Apagado AndAlso
                                        M.Data >= Inicio AndAlso M.Data < Fim AndAlso (Produto = 0 OrElse P.Ordem = Produto) AndAlso
                                        (Cliente = 0 OrElse M.Ordem_Cli_For = Cliente) AndAlso (Classe_Cliente = 0 OrElse (C IsNot Nothing AndAlso C.Ordem_Classe = Classe_Cliente)) AndAlso
                                        (Fabricante = 0 OrElse P.Ordem_Fabricante = Fabricante) AndAlso (Classe = 0 OrElse P.Ordem_Classe = Classe) AndAlso

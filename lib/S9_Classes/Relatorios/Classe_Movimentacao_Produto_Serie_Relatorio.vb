@@ -53,7 +53,7 @@ Public Class Classe_Movimentacao_Produto_Serie_Relatorio
                          Group Join C In Contexto.Set(Of Cli_For)() On M.Ordem_Cli_For Equals C.Ordem Into Pessoas = Group
                          From C In Pessoas.DefaultIfEmpty()
                          Where S.Ordem_Prod_Serv = Produto AndAlso (Da_Serie = "" OrElse S.Serie = Da_Serie) AndAlso (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso
-                               (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso M.Data >= Inicio AndAlso M.Data < Fim
+                               Not M.Apagado AndAlso M.Data >= Inicio AndAlso M.Data < Fim
                          Select New With {S.Serie, M.Data, M.Entrada_Saida, M.Sequencia, .Nome = If(C Is Nothing, "", C.Nome)}).ToList()
             Linhas = Lidas.Select(Function(L) New Linha_Movimentacao_Serie With {.Serie = L.Serie, .Data = L.Data, .Sequencia = L.Sequencia, .Cli_For = L.Nome,
                                                                                 .Tipo = If(L.Entrada_Saida = Entrada, "Entrada", "Saída")}).

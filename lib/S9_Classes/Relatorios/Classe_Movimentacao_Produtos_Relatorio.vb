@@ -136,7 +136,7 @@ Public Class Classe_Movimentacao_Produtos_Relatorio
         Dim Entrada = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada))
         Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Itens = Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking()
-            Dim Movimentos = Contexto.Set(Of Movimento)().AsNoTracking().Where(Function(M) M.Apagado Is Nothing OrElse M.Apagado <> "S")
+            Dim Movimentos = Contexto.Set(Of Movimento)().AsNoTracking().Where(Function(M) Not M.Apagado)
             Dim Do_Produto = From I In Itens
                              Join M In Movimentos On I.Ordem_Movimento Equals M.Ordem
                              Where I.Ordem_Prod_Serv = Produto AndAlso I.Estoque_Efetivado <> 0 AndAlso Not I.Linha_Excluida AndAlso M.Ordem_Filial = Filial AndAlso

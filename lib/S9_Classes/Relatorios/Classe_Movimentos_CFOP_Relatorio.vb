@@ -131,7 +131,7 @@ Public Class Classe_Movimentos_CFOP_Relatorio
                          Join I In Contexto.Set(Of View_Movimento_Prod_Serv)() On I.Ordem_Movimento Equals M.Ordem
                          Group Join C In Contexto.Set(Of Cli_For)() On M.Ordem_Cli_For Equals C.Ordem Into Pessoas = Group
                          From C In Pessoas.DefaultIfEmpty()
-                         Where M.Entrada_Saida = Tipo AndAlso M.Ordem_Filial = Filial AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
+                         Where M.Entrada_Saida = Tipo AndAlso M.Ordem_Filial = Filial AndAlso Not M.Apagado AndAlso
                                Not I.Linha_Excluida AndAlso (Pessoa = 0 OrElse M.Ordem_Cli_For = Pessoa) AndAlso
                                ((M.Data >= Inicio AndAlso M.Data < Fim) OrElse Com_Nota_No_Periodo.Contains(M.Ordem))
                          Select M.Ordem, M.Sequencia, M.Data, M.Efetivado_Estoque, M.Desefetivado_Estoque, M.Efetivado_Financeiro, Nome = C.Nome,
@@ -155,7 +155,7 @@ Public Class Classe_Movimentos_CFOP_Relatorio
                                         .Data_Nota = If(Nota Is Nothing, Nothing, Nota.Data_Emissao),
                                         .Situacao_Nota = If(Nota Is Nothing, "Em_Aberto", If(Nota.Documento_Cancelado, "Cancelada", "Fechada")),
                                         .Estoque_Efetivado = L.Efetivado_Estoque.GetValueOrDefault() AndAlso Not L.Desefetivado_Estoque,
-                                        .Financeiro_Efetivado = L.Efetivado_Financeiro = "True"}
+                                        .Financeiro_Efetivado = L.Efetivado_Financeiro}
                                 End Function).ToList()
         End Using
     End Function

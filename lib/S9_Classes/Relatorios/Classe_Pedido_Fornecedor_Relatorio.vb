@@ -117,7 +117,7 @@ Public Class Classe_Pedido_Fornecedor_Relatorio
                              Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
                              Join I In Contexto.Set(Of View_Movimento_Prod_Serv)() On I.Ordem_Movimento Equals M.Ordem
                              Join P In Contexto.Set(Of Prod_Serv)() On I.Ordem_Prod_Serv Equals CType(P.Ordem, Integer?)
-                             Where M.Entrada_Saida = Entrada AndAlso Tipos_Pedido.Contains(O.Tipo) AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
+                             Where M.Entrada_Saida = Entrada AndAlso Tipos_Pedido.Contains(O.Tipo) AndAlso Not M.Apagado AndAlso
                                    Not V.Estoque_Efetivado AndAlso Not V.Desefetivado AndAlso Not I.Linha_Excluida AndAlso
                                    M.Ordem_Cli_For = Fornecedor AndAlso (Filial = 0 OrElse M.Ordem_Filial = Filial)
                              Order By M.Sequencia, I.Numero_Linha
@@ -130,7 +130,7 @@ Public Class Classe_Pedido_Fornecedor_Relatorio
                                    Join V In Contexto.Set(Of View_Movimento_Pesquisa)() On V.Ordem_Movimento Equals M.Ordem
                                    Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
                                    Join I In Contexto.Set(Of View_Movimento_Prod_Serv)() On I.Ordem_Movimento Equals M.Ordem
-                                   Where M.Entrada_Saida = Entrada AndAlso Not Tipos_Pedido.Contains(O.Tipo) AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
+                                   Where M.Entrada_Saida = Entrada AndAlso Not Tipos_Pedido.Contains(O.Tipo) AndAlso Not M.Apagado AndAlso
                                          V.Estoque_Efetivado AndAlso Not V.Desefetivado AndAlso Not I.Linha_Excluida AndAlso
                                          M.Ordem_Cli_For = Fornecedor AndAlso Produtos.Contains(I.Ordem_Prod_Serv)
                                    Select I.Ordem_Prod_Serv, M.Data, M.Ordem, I.Preco_Unitario).ToList()

@@ -89,7 +89,7 @@ Public Class Classe_Pedido_Venda_Relatorio
                              Join I In Contexto.Set(Of View_Movimento_Prod_Serv)() On I.Ordem_Movimento Equals M.Ordem
                              Group Join C In Contexto.Set(Of Cli_For)() On M.Ordem_Cli_For Equals C.Ordem Into Clientes = Group
                              From C In Clientes.DefaultIfEmpty()
-                             Where M.Entrada_Saida = Saida AndAlso Tipos_Pedido.Contains(O.Tipo) AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
+                             Where M.Entrada_Saida = Saida AndAlso Tipos_Pedido.Contains(O.Tipo) AndAlso Not M.Apagado AndAlso
                                    Not I.Linha_Excluida AndAlso M.Data >= Inicio AndAlso M.Data < Fim AndAlso
                                    (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso (Cliente = 0 OrElse M.Ordem_Cli_For = Cliente) AndAlso
                                    (Numero = 0 OrElse M.Sequencia = Numero)

@@ -114,7 +114,7 @@ Public Class Classe_Pedidos_Entrada_Relatorio
                              Join I In Contexto.Set(Of View_Movimento_Prod_Serv)() On I.Ordem_Movimento Equals M.Ordem
                              Join P In Contexto.Set(Of Prod_Serv)() On I.Ordem_Prod_Serv Equals CType(P.Ordem, Integer?)
                              Join F In Contexto.Set(Of Cli_For)() On M.Ordem_Cli_For Equals F.Ordem
-                             Where M.Entrada_Saida = Entrada AndAlso Tipos_Pedido.Contains(O.Tipo) AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
+                             Where M.Entrada_Saida = Entrada AndAlso Tipos_Pedido.Contains(O.Tipo) AndAlso Not M.Apagado AndAlso
                                    Not I.Linha_Excluida AndAlso M.Data >= Inicio AndAlso M.Data < Fim AndAlso (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso
                                    (Fornecedor = 0 OrElse M.Ordem_Cli_For = Fornecedor) AndAlso (Produto = 0 OrElse P.Ordem = Produto)
                              Order By M.Sequencia, I.Numero_Linha

@@ -242,7 +242,7 @@ Public Class Classe_Prod_Serv_Relatorio
         Dim Filial = Chave_Filtro(Filial_Selecionada)
         Dim Compras = (From I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking()
                        Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
-                       Where M.Entrada_Saida = Entrada AndAlso (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
+                       Where M.Entrada_Saida = Entrada AndAlso (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso Not M.Apagado AndAlso
                              Not I.Linha_Excluida AndAlso I.Ordem_Prod_Serv IsNot Nothing
                        Select New With {.Produto = I.Ordem_Prod_Serv.Value, M.Data, M.Sequencia, I.Preco_Unitario}).ToList()
         Dim Ultimas = Compras.GroupBy(Function(C) C.Produto).ToDictionary(Function(G) G.Key, Function(G) G.OrderByDescending(Function(C) C.Data).ThenByDescending(Function(C) C.Sequencia).First())

@@ -105,7 +105,7 @@ Public Class Classe_Produtos_Comprar_Demanda_Relatorio
                     Dim Ordens = Filtrados.Select(Function(P) CType(P.Ordem, Integer?))
                     Dim Itens = From I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking()
                                 Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
-                                Where Not I.Linha_Excluida AndAlso Filiais_Escolhidas.Contains(M.Ordem_Filial) AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
+                                Where Not I.Linha_Excluida AndAlso Filiais_Escolhidas.Contains(M.Ordem_Filial) AndAlso Not M.Apagado AndAlso
                                       Ordens.Contains(I.Ordem_Prod_Serv)
                                 Select I, M
                     Dim Estoques = (From X In Itens Where X.I.Estoque_Efetivado <> 0

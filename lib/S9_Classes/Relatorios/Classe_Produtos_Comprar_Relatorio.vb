@@ -180,7 +180,7 @@ Public Class Classe_Produtos_Comprar_Relatorio
                     Dim Ordens = Produtos.Select(Function(P) CType(P.Ordem, Integer?)).ToList()
                     Dim Itens = From I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking()
                                 Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
-                                Where Not I.Linha_Excluida AndAlso M.Ordem_Filial = Filial AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso Ordens.Contains(I.Ordem_Prod_Serv)
+                                Where Not I.Linha_Excluida AndAlso M.Ordem_Filial = Filial AndAlso Not M.Apagado AndAlso Ordens.Contains(I.Ordem_Prod_Serv)
                                 Select I, M
                     Dim Estoques = (From X In Itens Where X.I.Estoque_Efetivado <> 0
                                     Group By X.I.Ordem_Prod_Serv Into Estoque = Sum(If(X.M.Entrada_Saida = Entrada, X.I.Quantidade, -X.I.Quantidade))).

@@ -443,7 +443,7 @@ Public Class Classe_Produtos_Sem_Movimentacao_Relatorio
                                 Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
                                 Join V In Contexto.Set(Of View_Movimento_Pesquisa)() On V.Ordem_Movimento Equals M.Ordem
                                 Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
-                                Where Not I.Linha_Excluida AndAlso M.Ordem_Filial = Filial AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso I.Ordem_Prod_Serv.HasValue
+                                Where Not I.Linha_Excluida AndAlso M.Ordem_Filial = Filial AndAlso Not M.Apagado AndAlso I.Ordem_Prod_Serv.HasValue
                                 Select I.Ordem_Prod_Serv, I.Quantidade, I.Estoque_Efetivado, M.Entrada_Saida, M.Data, O.Tipo
                     Dim Movimentados = New HashSet(Of Integer)(
                         (From X In Itens

@@ -192,7 +192,7 @@ Public Class Classe_Relatorio_Comparativo_Vendas
             Dim Ordens = _Filiais.Select(Function(F) F.Ordem).ToList()
             Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
                 Dim Vendas = Contexto.Set(Of Movimento)().AsNoTracking().
-                    Where(Function(M) M.Entrada_Saida = Saida AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
+                    Where(Function(M) M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso
                                       M.Data >= Inicio AndAlso M.Data < Fim AndAlso Ordens.Contains(M.Ordem_Filial)).
                     GroupBy(Function(M) M.Ordem_Filial).
                     Select(Function(G) New With {.Filial = G.Key, .Quantidade = G.Count(), .Valor = G.Sum(Function(M) M.Preco_Final_Somado)}).ToList()

@@ -69,7 +69,7 @@ Public Class Classe_Ultima_Compra_Relatorio
                                                Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
                                                Join F In Contexto.Set(Of Cli_For)() On M.Ordem_Cli_For Equals F.Ordem
                                                Join P In Contexto.Set(Of Prod_Serv)() On I.Ordem_Prod_Serv Equals P.Ordem
-                                               Where M.Entrada_Saida = Entrada AndAlso M.Ordem_Filial = Filial AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
+                                               Where M.Entrada_Saida = Entrada AndAlso M.Ordem_Filial = Filial AndAlso Not M.Apagado AndAlso
                                                      Not I.Linha_Excluida AndAlso (Fornecedor = 0 OrElse M.Ordem_Cli_For = Fornecedor) AndAlso (Com_Inativos OrElse Not P.Inativo) AndAlso
                                                      (Classe = 0 OrElse P.Ordem_Classe = Classe) AndAlso (Subclasse = 0 OrElse P.Ordem_Subclasse = Subclasse) AndAlso
                                                      (Grupo = 0 OrElse P.Ordem_Grupo = Grupo) AndAlso (Familia = 0 OrElse P.Ordem_Familia = Familia) AndAlso

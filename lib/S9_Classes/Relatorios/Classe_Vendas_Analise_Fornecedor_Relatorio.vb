@@ -130,7 +130,7 @@ Public Class Classe_Vendas_Analise_Fornecedor_Relatorio
                              Join P In Contexto.Set(Of Prod_Serv)() On I.Ordem_Prod_Serv Equals CType(P.Ordem, Integer?)
                              Join PF In Contexto.Set(Of Prod_Serv_Fornecedores)() On PF.Ordem_Prod_Serv Equals P.Ordem
                              Join F In Contexto.Set(Of Cli_For)() On PF.Ordem_Cli_For Equals F.Ordem
-                             Where M.Entrada_Saida = Saida AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso Not I.Linha_Excluida AndAlso
+                             Where M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso Not I.Linha_Excluida AndAlso
                                    (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso M.Data >= Inicio AndAlso M.Data < Fim AndAlso
                                    (Fornecedor = 0 OrElse PF.Ordem_Cli_For = Fornecedor) AndAlso (Servicos OrElse P.Tipo <> "V")
                              Select Codigo_Fornecedor = F.Codigo, Nome_Fornecedor = F.Nome, P.Codigo, P.Nome, I.Quantidade, I.Preco_Total_Com_Desconto,

@@ -111,7 +111,7 @@ Public Class Classe_Vendas_Entrega_Futura_Relatorio
                              Join P In Contexto.Set(Of Prod_Serv)() On I.Ordem_Prod_Serv Equals CType(P.Ordem, Integer?)
                              Group Join C In Contexto.Set(Of Cli_For)() On M.Ordem_Cli_For Equals C.Ordem Into Clientes = Group
                              From C In Clientes.DefaultIfEmpty()
-                             Where M.Entrada_Saida = Saida AndAlso O.Tipo = Tipo_VEF AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
+                             Where M.Entrada_Saida = Saida AndAlso O.Tipo = Tipo_VEF AndAlso Not M.Apagado AndAlso
                                    (M.Situacao_VEF Is Nothing OrElse M.Situacao_VEF <> Cancelado) AndAlso Not I.Linha_Excluida AndAlso
                                    M.Data >= Inicio AndAlso M.Data < Fim AndAlso (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso
                                    (Cliente = 0 OrElse M.Ordem_Cli_For = Cliente) AndAlso (Produto = 0 OrElse P.Ordem = Produto) AndAlso

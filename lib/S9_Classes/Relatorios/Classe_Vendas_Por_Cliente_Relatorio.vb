@@ -69,7 +69,7 @@ Public Class Classe_Vendas_Por_Cliente_Relatorio
             Dim Itens = Contexto.Set(Of View_Movimento_Prod_Serv)()
             Dim Consulta = From M In Contexto.Set(Of Movimento)().AsNoTracking()
                            Join C In Contexto.Set(Of Cli_For)() On M.Ordem_Cli_For Equals C.Ordem
-                           Where M.Entrada_Saida = Saida AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
+                           Where M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso
                                  M.Data >= Inicio AndAlso M.Data < Fim AndAlso
                                  (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso (Cliente = 0 OrElse M.Ordem_Cli_For = Cliente) AndAlso
                                  (Classe = 0 OrElse C.Ordem_Classe = Classe) AndAlso

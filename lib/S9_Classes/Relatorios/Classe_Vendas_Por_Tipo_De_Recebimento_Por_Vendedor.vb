@@ -104,7 +104,7 @@ Public Class Classe_Vendas_Por_Tipo_De_Recebimento_Por_Vendedor
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Lidos = (From R In Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().AsNoTracking()
                          Join M In Contexto.Set(Of Movimento)() On R.Ordem_Movimento Equals M.Ordem
-                         Where M.Entrada_Saida = Saida AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
+                         Where M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso
                                R.Pagar_Receber = Receber AndAlso M.Ordem_Filial = Filial AndAlso R.Data >= Inicio AndAlso R.Data < Fim
                          Select R, M).ToList().
                          Select(Function(L) New With {L.R, .Vendedor = Vendedor_Da_Venda(L.M, De)}).

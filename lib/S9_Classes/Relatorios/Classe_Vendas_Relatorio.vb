@@ -80,7 +80,7 @@ Public Class Classe_Vendas_Relatorio
                                Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
                                Join P In Contexto.Set(Of Prod_Serv)() On I.Ordem_Prod_Serv Equals CType(P.Ordem, Integer?)
                                Join C In Contexto.Set(Of Cli_For)() On M.Ordem_Cli_For Equals C.Ordem
-                               Where M.Entrada_Saida = Saida AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso Not I.Linha_Excluida AndAlso
+                               Where M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso Not I.Linha_Excluida AndAlso
                                      M.Data >= Inicio AndAlso M.Data < Fim AndAlso
                                      (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso (Cliente = 0 OrElse M.Ordem_Cli_For = Cliente) AndAlso
                                      (Vendedor1 = 0 OrElse M.Ordem_Vendedor1 = Vendedor1) AndAlso (Vendedor2 = 0 OrElse M.Ordem_Vendedor2 = Vendedor2) AndAlso

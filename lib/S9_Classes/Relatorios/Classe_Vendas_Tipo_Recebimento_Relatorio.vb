@@ -74,7 +74,7 @@ Public Class Classe_Vendas_Tipo_Recebimento_Relatorio
             Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
                 Dim Recebimentos = (From R In Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().AsNoTracking()
                                     Join M In Contexto.Set(Of Movimento)() On R.Ordem_Movimento Equals M.Ordem
-                                    Where M.Entrada_Saida = Saida AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso
+                                    Where M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso
                                           R.Pagar_Receber = Receber AndAlso M.Ordem_Filial = Filial AndAlso (Caixa = 0 OrElse R.Ordem_Caixa = Caixa) AndAlso
                                           R.Data >= Inicio AndAlso R.Data < Fim
                                     Select R).ToList()

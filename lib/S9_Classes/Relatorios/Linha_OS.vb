@@ -65,14 +65,14 @@ Public Class Linha_OS
                          Join M In Contexto.Set(Of Movimento)() On O.Ordem_Movimento Equals M.Ordem
                          Join C In Contexto.Set(Of Cli_For)() On M.Ordem_Cli_For Equals C.Ordem
                          Let Ordem_Tecnico = Pesquisas.Where(Function(V) V.Ordem_Movimento = M.Ordem).Select(Function(V) V.Ordem_Tecnico1).FirstOrDefault()
-                         Where (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso
+                         Where Not M.Apagado AndAlso (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso
                                M.Data >= Inicio AndAlso M.Data < Fim AndAlso (Cliente = 0 OrElse M.Ordem_Cli_For = Cliente) AndAlso
                                (Tecnico = 0 OrElse Ordem_Tecnico = Tecnico)
                          Select O.Numero, M.Data, C.Codigo, C.Nome, O.Nome_Prod_Serv, O.Tipo_Geral, O.Fechada, O.Entregue_Data, M.Preco_Total_Com_Desconto_Somado,
                                 Nome_Tecnico = Funcionarios.Where(Function(F) F.Ordem = Ordem_Tecnico).Select(Function(F) F.Nome).FirstOrDefault()).ToList()
             Return Lidas.Select(Function(L) New Linha_OS With {
                 .Numero = L.Numero, .Data = L.Data, .Cliente = L.Codigo & " - " & L.Nome, .Tecnico = If(L.Nome_Tecnico, ""), .Item = L.Nome_Prod_Serv, .Tipo = L.Tipo_Geral,
-                .Fechada = L.Fechada = "S", .Entregue_Data = L.Entregue_Data, .Total = L.Preco_Total_Com_Desconto_Somado}).
+                .Fechada = L.Fechada, .Entregue_Data = L.Entregue_Data, .Total = L.Preco_Total_Com_Desconto_Somado}).
                 OrderBy(Function(L) L.Data).ThenBy(Function(L) L.Numero).ToList()
         End Using
     End Function

@@ -38,7 +38,7 @@ Public Class Linha_OS_Servico
                          Join P In Contexto.Set(Of Prod_Serv)() On I.Ordem_Prod_Serv Equals CType(P.Ordem, Integer?)
                          Join C In Contexto.Set(Of Cli_For)() On M.Ordem_Cli_For Equals C.Ordem
                          Let Ordem_Tecnico = Pesquisas.Where(Function(V) V.Ordem_Movimento = M.Ordem).Select(Function(V) V.Ordem_Tecnico1).FirstOrDefault()
-                         Where (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso Not I.Linha_Excluida AndAlso P.Tipo = "V" AndAlso
+                         Where Not M.Apagado AndAlso Not I.Linha_Excluida AndAlso P.Tipo = "V" AndAlso
                                M.Ordem_Filial = Filial AndAlso M.Data >= Inicio AndAlso M.Data < Fim AndAlso
                                (Cliente = 0 OrElse M.Ordem_Cli_For = Cliente) AndAlso (Servico = 0 OrElse P.Ordem = Servico) AndAlso
                                (Tecnico = 0 OrElse Ordem_Tecnico = Tecnico)

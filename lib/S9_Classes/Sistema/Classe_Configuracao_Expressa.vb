@@ -26,7 +26,7 @@ Public Class Classe_Configuracao_Expressa
         Dim Filial = Ambiente.Filial_Atual.Instancia
         If Filial IsNot Nothing Then
             _Cod_Reg_Tributario = CInt(Val(If(Filial.CRT, 0)))
-            _Habilitar_Emitir_Documentos_Fiscais = CBool(If(Filial.Utilizo_Modulos_Fiscais, False))
+            _Habilitar_Emitir_Documentos_Fiscais = Filial.Utilizo_Modulos_Fiscais
         End If
     End Sub
 
@@ -200,11 +200,11 @@ Public Class Classe_Configuracao_Expressa
             Dim Linha = Contexto.Set(Of Filiais)().FirstOrDefault(Function(F) F.Ordem = Ordem)
             If Linha Is Nothing Then Exit Sub
             Linha.CRT = Cod_Reg_Tributario
-            Linha.Utilizo_Modulos_Fiscais = Habilitar_Emitir_Documentos_Fiscais.ToString()
+            Linha.Utilizo_Modulos_Fiscais = Habilitar_Emitir_Documentos_Fiscais
             Contexto.SaveChanges()
         End Using
         Filial.CRT = Cod_Reg_Tributario
-        Filial.Utilizo_Modulos_Fiscais = Habilitar_Emitir_Documentos_Fiscais.ToString()
+        Filial.Utilizo_Modulos_Fiscais = Habilitar_Emitir_Documentos_Fiscais
     End Sub
 
     Private Sub Gravar_Funcionario()

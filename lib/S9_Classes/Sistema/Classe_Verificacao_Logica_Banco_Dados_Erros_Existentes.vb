@@ -26,7 +26,7 @@ Public Class Classe_Verificacao_Logica_Banco_Dados_Erros_Existentes
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Contas = Contexto.Set(Of Financeiro_Contas)()
             Return (From M In Contexto.Set(Of Movimento)()
-                    Where M.Efetivado_Financeiro = "True" AndAlso (M.Apagado Is Nothing OrElse M.Apagado <> "S") AndAlso M.Preco_Final_Somado <> 0 AndAlso
+                    Where M.Efetivado_Financeiro AndAlso Not M.Apagado AndAlso M.Preco_Final_Somado <> 0 AndAlso
                           (M.Ordem_Financeiro = 0 OrElse Not Contas.Any(Function(C) C.Ordem_Pai = M.Ordem_Financeiro))
                     Order By M.Sequencia
                     Select New Sequencias_Efetivadas_Sem_Financeiro With {.Ordem = M.Ordem, .Sequencia = M.Sequencia, .Ordem_Filial = M.Ordem_Filial,
