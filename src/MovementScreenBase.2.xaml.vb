@@ -560,7 +560,9 @@ Partial Public MustInherit Class MovementScreenBase
     ''' </summary>
     Protected Overridable Async Sub Realiza_Gravacao()
 
+        Dim Gravou As Boolean = False
         Try
+            Iniciou_Realiza_Gravacao()
             Dim continuar As Boolean = True
             'Exclusive Or Padrão e financeiro são selecionados por padrão, mas Padrão está desabilitado fazendo com que eu preciso deixar exclusivamente o Recebido como seleção teórica.
             Controlador_Movimento.Controlador_Itens.Serializar_Financeiro_Exclusive_Or_Padrao = True
@@ -673,6 +675,8 @@ Partial Public MustInherit Class MovementScreenBase
                 _Espera_Gravacao = Nothing
                 Exit Sub
             End If
+            Await Efetiva_Financeiro_Gravado()
+            Gravou = True
 
             ' The save log is written only after a successful save. If Fechar_Tela returns False,
             ' the closing log is not written.
@@ -735,6 +739,13 @@ Partial Public MustInherit Class MovementScreenBase
 
 #End If
 
+        Finally
+            ' As the checkout's end of saving: the wait overlay closes and another save may start.
+            If _Espera_Gravacao IsNot Nothing Then Ocultar_Tela(_Espera_Gravacao, 200, 0, True, Nothing, False)
+            _Espera_Gravacao = Nothing
+            _Iniciado_Gravacao = False
+            Finalizou_Realiza_Gravacao(Gravou)
+            _Iniciado_Receber = False
         End Try
 
     End Sub

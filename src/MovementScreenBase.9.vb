@@ -120,9 +120,23 @@ Partial Public MustInherit Class MovementScreenBase
         Return Not Controlador_Movimento.Linha_Nova
     End Function
 
-    ''' <summary>Clears the screen for a new movement after a writing; False when it stays (the user refused).</summary>
+    ''' <summary>
+    ''' Once the movement is written by the receipt (Receber) or by an operation that effects its finance on saving
+    ''' (Efetivado_Financeiro set by the save), its forms of receipt or payment are written as its settlement (its accounts
+    ''' under Movimento.Ordem_Financeiro), as the checkout does after its save.
+    ''' </summary>
+    Protected Function Efetiva_Financeiro_Gravado() As Task
+        If Not (_Iniciado_Receber OrElse Controlador_Movimento.Linha.Efetivado_Financeiro) Then Return Task.CompletedTask
+        Controlador_Movimento.Linha.Efetivando_Financeiro = True
+        Return Controlador_Movimento.Efetiva_GravaAsync()
+    End Function
+
+    ''' <summary>
+    ''' Clears the screen for a new movement; False when it stays (the user refused). After a writing the movement written
+    ''' stays on the screen: the steps after the writing (Finalizou_Realiza_Gravacao) print it and clear it as the settings say.
+    ''' </summary>
     Protected Function Fechar_Tela(Callback As Action, Apos_Gravar As Boolean) As Boolean
-        If Not Novo(Not Apos_Gravar) Then Return False
+        If Not Apos_Gravar AndAlso Not Novo(True) Then Return False
         If Callback IsNot Nothing Then Callback.Invoke()
         Return True
     End Function

@@ -172,6 +172,12 @@ Partial Public MustInherit Class MovementScreenBase
     '***************************************************************************
 
     Protected Overridable Sub Confirmou_Recebimento_Pagamento()
+        ' As the checkout: the receipt confirmed, the movement is saved (its settlement with it).
+        B_Gravar_MouseUp()
+    End Sub
+
+    Private Sub _UC_Recebimento_Pagamento_Confirmou() Handles _UC_Recebimento_Pagamento.Confirmou
+        Confirmou_Recebimento_Pagamento()
     End Sub
 
     Protected Overridable Function Confirma_Fechar_Tela() As Boolean

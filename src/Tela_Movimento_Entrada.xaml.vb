@@ -801,6 +801,14 @@ Public Class Tela_Movimento_Entrada
     ''' </summary>
     Protected Overrides Sub Confirmou_Recebimento_Pagamento()
 
+        ' The receipt lists the accounts the entry's settlement wrote: an entry not yet effected is saved first
+        ' (its settlement with it) and the receipt follows that save (Finalizou_Realiza_Gravacao).
+        If Not Me.Controlador_Movimento.Linha.Efetivado_Financeiro Then
+            _Recibo_Apos_Gravar = True
+            MyBase.Confirmou_Recebimento_Pagamento()
+            Exit Sub
+        End If
+
         Dim Acao_Sem_Recibo As New UiCallback(
             Sub()
 
@@ -2332,7 +2340,12 @@ Public Class Tela_Movimento_Entrada
     ''' referenced document yet, the referenced-document screen opens. Invoice tracking restarts
     ''' whatever the outcome.
     ''' </summary>
+    Private _Recibo_Apos_Gravar As Boolean
+
     Protected Overrides Sub Finalizou_Realiza_Gravacao(Sucesso As Boolean)
+
+        If Sucesso AndAlso _Recibo_Apos_Gravar AndAlso Me.Controlador_Movimento.Linha.Efetivado_Financeiro Then Confirmou_Recebimento_Pagamento()
+        _Recibo_Apos_Gravar = False
 
         If Sucesso AndAlso
             Me.Controlador_Movimento.Linha.Tipo_Operacao = Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Entrada.Devolucao_de_Mercadoria_de_Cliente) AndAlso

@@ -183,4 +183,17 @@ Public Class Movimento_Saida_Testes
         Assert.Equal(1, Classe_Movimento.Proxima_Sequencia(Movimentos, 3))
     End Sub
 
+    <Fact>
+    Public Sub Venda_Nova_Recebe_Itens_E_A_Efetivada_No_Financeiro_Os_Recusa()
+        Dim Venda As New Classe_Movimento_Saida_Tela_Saida(True)
+        Venda.Linha = New Movimento
+        Venda.Controlador_Itens.Linha = New Movimento_Item_Saida With {.Quantidade = 1D, .Preco_Unitario = 10D}
+        Venda.Adiciona_Prod_Serv(False)
+        Assert.Single(Venda.Controlador_Itens.Lista_Sem_Excluidos)
+
+        Venda.Linha.Efetivado_Financeiro = True
+        Venda.Controlador_Itens.Linha = New Movimento_Item_Saida With {.Quantidade = 1D, .Preco_Unitario = 5D}
+        Assert.Throws(Of S9_Excecao.Excecoes.Movimento.Movimentacao_Ja_Efetivada)(Sub() Venda.Adiciona_Prod_Serv(False))
+    End Sub
+
 End Class

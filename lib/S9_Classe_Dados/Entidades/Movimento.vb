@@ -317,12 +317,12 @@ Public Class Movimento
         End Set
     End Property
 
-    Private _Efetivando_Financeiro As String
-    Public Property Efetivando_Financeiro As String
+    Private _Efetivando_Financeiro As Boolean
+    Public Property Efetivando_Financeiro As Boolean
         Get
             Return _Efetivando_Financeiro
         End Get
-        Set(value As String)
+        Set(value As Boolean)
             SetProperty(_Efetivando_Financeiro, value)
         End Set
     End Property

@@ -222,18 +222,18 @@ Partial Public Class Classe_Movimento
         If Marcado(Linha.Efetivando_Estoque) AndAlso Not Linha.Efetivado_Estoque.GetValueOrDefault() Then
             If Not Await Efetiva_Estoque(Desefetiva:=False, Necessita_Efetivacao:=True) Then Throw New InvalidOperationException("Falha ao tentar efetivar o estoque.")
         End If
-        If Marcado(Linha.Efetivando_Financeiro) OrElse Houve_Alteracao_Contrato_Financeiro_Vinculado() Then
+        If Linha.Efetivando_Financeiro OrElse Houve_Alteracao_Contrato_Financeiro_Vinculado() Then
             Dim Formas = Controlador_Formas_Recebimento_Pagamento
             If Formas.Linha IsNot Nothing Then
                 Formas.Linha.Ordem_Movimento = Linha.Ordem
-                Formas.Gravar_Linha(Marcado(Linha.Efetivando_Financeiro) OrElse Linha.Efetivado_Financeiro)
+                Formas.Gravar_Linha(Linha.Efetivando_Financeiro OrElse Linha.Efetivado_Financeiro)
                 Linha.Ordem_Financeiro = Formas.Ordem_Financeiro
                 Formas.Ocorreu_Alteracao = False
             End If
-            If Marcado(Linha.Efetivando_Financeiro) Then Linha.Efetivado_Financeiro = True
+            If Linha.Efetivando_Financeiro Then Linha.Efetivado_Financeiro = True
         End If
         Linha.Efetivando_Estoque = 0
-        Linha.Efetivando_Financeiro = False.ToString()
+        Linha.Efetivando_Financeiro = False
         Gravar()
     End Function
 #End Region
