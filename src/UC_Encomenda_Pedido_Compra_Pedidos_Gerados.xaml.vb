@@ -264,6 +264,12 @@ Public Class UC_Encomenda_Pedido_Compra_Pedidos_Gerados
                                                         Dim Controle_Erro As Control = Button_Imprimir_Enviar
                                                         Try
                                                             'Controlador_Encomendas_Entrada.Controlador_Email.Enviar_Email_Sync()
+                                                            ' The controller sends every generated order's e-mail at once, with the layout confirmed.
+                                                            Controlador_Encomendas_Entrada.Ordem_Configuracao_Email_Layout = Classe_Layout.Ordem
+                                                            Controlador_Encomendas_Entrada.Validar_Email()
+                                                            _Espera_Pedido_Compras = Espera_Circular.Exibir(Tela_Pai.Tela_Raiz, Tela_em_Si)
+                                                            Controlador_Encomendas_Entrada.Enviar_Email()
+                                                            ItensPendentes.Clear()
                                                         Catch ex As Excecoes.Validacao.Campo_Obrigatorio_Branco
                                                             Msg_Erro = ex.Message
                                                             Select Case ex.Nome_Campo

@@ -178,6 +178,8 @@ Public Class UC_Meta_Vendas_Nova_Meta
         ' WPF can raise Loaded more than once; the flag keeps the handlers below from being
         ' attached twice.
         If Inicializacao_Completa Then Exit Sub
+        ' The fields edit the employee goal the parent's controller holds.
+        DataContext = Tela_Pai.Controlador.Controlador_Meta_Funcionario
 
         If Funcionario.IsEnabled Then
             Funcionario.Focus()

@@ -225,6 +225,8 @@ Public Class Classe_Movimento_Encomendas_Pedido_Compra
         Dim Ordem_Config = Ordem_Configuracao_Email
         Dim Destinos = Lista_Movimento_Encomenda.Select(Function(P) P.Controlador_Cli_For.Retorna_Um_Email).Where(Function(E) Not String.IsNullOrEmpty(E)).Distinct().ToList()
         Dim Html = Email_Enviado.Mensagem_HTML
+        ' The end is told on the screen's thread (the screens close their wait indicator).
+        Dim Tela = Threading.SynchronizationContext.Current
         Task.Run(Sub()
                      Try
                          Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
@@ -237,7 +239,11 @@ Public Class Classe_Movimento_Encomendas_Pedido_Compra
                              Next
                          End Using
                      Finally
-                         RaiseEvent Processo_Envio_Email_Concluido()
+                         If Tela Is Nothing Then
+                             RaiseEvent Processo_Envio_Email_Concluido()
+                         Else
+                             Tela.Post(Sub(Estado) RaiseEvent Processo_Envio_Email_Concluido(), Nothing)
+                         End If
                      End Try
                  End Sub)
     End Sub
