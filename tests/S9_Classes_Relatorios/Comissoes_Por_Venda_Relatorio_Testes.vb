@@ -31,4 +31,17 @@ Public Class Comissoes_Por_Venda_Relatorio_Testes
         Assert.Equal("A Prazo", Linhas.Single().Forma)
     End Sub
 
+    <Fact>
+    Public Sub Comissionado_Filtrado_E_Lido_Pelos_Itens()
+        Versao_Fixa.Registrar()
+        Using Contexto As New S9DbContext("Data Source=sem_servidor;Initial Catalog=teste")
+            ' The movement keeps no commissioned person: the search asks its items (it translates, and reads them).
+            Dim Sql = Classe_Comissoes_Por_Venda_Relatorio.Consulta_Vendas(Contexto, 1, Date.Today, Date.Today.AddDays(1), 0, 9).ToString()
+            Assert.Contains("View_Movimento_Prod_Serv", Sql)
+        End Using
+        ' The one chosen when the items name him, else the first they name.
+        Assert.Equal(9, Classe_Comissoes_Por_Venda_Relatorio.Comissionado_Dos_Itens({0, 4, 9}, 9))
+        Assert.Equal(4, Classe_Comissoes_Por_Venda_Relatorio.Comissionado_Dos_Itens({0, 4, 9}, 0))
+    End Sub
+
 End Class

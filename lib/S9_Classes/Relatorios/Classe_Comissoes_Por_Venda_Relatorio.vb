@@ -138,6 +138,43 @@ Public Class Classe_Comissoes_Por_Venda_Relatorio
         Return Layout
     End Function
 
+    ''' <summary>
+    ''' The sales (exit movements not deleted, of an operation that generates commission) of the branch (0: all) in the
+    ''' period, of the seller (first or second) and of the commissioned person (0: any). A movement keeps no commissioned
+    ''' person of its own: its items name him (View_Movimento_Prod_Serv.Ordem_Comissionado).
+    ''' </summary>
+    Public Shared Function Consulta_Vendas(Contexto As S9DbContext, Filial As Integer, Inicio As Date, Fim As Date, Vendedor As Integer, Comissionado As Integer) As IQueryable(Of Movimento)
+        Dim Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Saida))
+        Dim Itens = Contexto.Set(Of View_Movimento_Prod_Serv)()
+        Return From M In Contexto.Set(Of Movimento)().AsNoTracking()
+               Join V In Contexto.Set(Of View_Movimento_Pesquisa)() On V.Ordem_Movimento Equals M.Ordem
+               Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
+               Where M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso O.Movimenta_Comissao <> 0 AndAlso
+                     (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso M.Data >= Inicio AndAlso M.Data < Fim AndAlso
+                     (Vendedor = 0 OrElse M.Ordem_Vendedor1 = Vendedor OrElse M.Ordem_Vendedor2 = Vendedor) AndAlso
+                     (Comissionado = 0 OrElse Itens.Any(Function(I) I.Ordem_Movimento = M.Ordem AndAlso Not I.Linha_Excluida AndAlso I.Ordem_Comissionado = Comissionado))
+               Select M
+    End Function
+
+    ''' <summary>The commissioned person of a sale from those its items name: the one chosen (Escolhido) when they name him, else the first.</summary>
+    Public Shared Function Comissionado_Dos_Itens(Comissionados As IEnumerable(Of Integer), Escolhido As Integer) As Integer
+        If Escolhido <> 0 AndAlso Comissionados.Contains(Escolhido) Then Return Escolhido
+        Return Comissionados.FirstOrDefault(Function(C) C <> 0)
+    End Function
+
+    ''' <summary>Fills each sale read with its commissioned person (Movimento.Ordem_Comissionado, no column), read from its items.</summary>
+    Friend Shared Sub Ler_Comissionados(Contexto As S9DbContext, Vendas As IEnumerable(Of Movimento), Escolhido As Integer)
+        Dim Ordens = Vendas.Select(Function(M) M.Ordem).Distinct().ToList()
+        Dim Dos_Itens = Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking().
+            Where(Function(I) Ordens.Contains(I.Ordem_Movimento) AndAlso Not I.Linha_Excluida AndAlso I.Ordem_Comissionado <> 0).
+            Select(Function(I) New With {I.Ordem_Movimento, I.Numero_Linha, I.Ordem_Comissionado}).ToList().
+            GroupBy(Function(I) I.Ordem_Movimento).
+            ToDictionary(Function(G) G.Key, Function(G) Comissionado_Dos_Itens(G.OrderBy(Function(I) I.Numero_Linha).Select(Function(I) I.Ordem_Comissionado), Escolhido))
+        For Each Venda In Vendas
+            If Dos_Itens.ContainsKey(Venda.Ordem) Then Venda.Ordem_Comissionado = Dos_Itens(Venda.Ordem)
+        Next
+    End Sub
+
     ''' <summary>Checks the fields and reads the sales with their sellers' commissions (Linhas); Pesquisa_Concluida follows (with the error, if any).</summary>
     Public Sub Pesquisar()
         Dim Filial = Chave_Filtro(Detalhe_Filial)
@@ -151,16 +188,9 @@ Public Class Classe_Comissoes_Por_Venda_Relatorio
         Dim Erro As Exception = Nothing
         Try
             Dim Vendedor = Chave_Filtro(Detalhe_Vendedor), Comissionado = Chave_Filtro(Detalhe_Comissionado)
-            Dim Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Saida))
             Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
-                Dim Vendas = (From M In Contexto.Set(Of Movimento)().AsNoTracking()
-                              Join V In Contexto.Set(Of View_Movimento_Pesquisa)() On V.Ordem_Movimento Equals M.Ordem
-                              Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
-                              Where M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso O.Movimenta_Comissao <> 0 AndAlso
-                                    M.Ordem_Filial = Filial AndAlso M.Data >= Inicio AndAlso M.Data < Fim AndAlso
-                                    (Vendedor = 0 OrElse M.Ordem_Vendedor1 = Vendedor OrElse M.Ordem_Vendedor2 = Vendedor) AndAlso
-                                    (Comissionado = 0 OrElse M.Ordem_Comissionado = Comissionado)
-                              Select M).ToList()
+                Dim Vendas = Consulta_Vendas(Contexto, Filial, Inicio, Fim, Vendedor, Comissionado).ToList()
+                Ler_Comissionados(Contexto, Vendas, Comissionado)
                 Linhas = Calcular(Contexto, Vendas, Vendedor, Vendas_Como)
             End Using
         Catch ex As Exception

@@ -53,11 +53,12 @@ Public Class Classe_Comissoes_Simples_Movimento_Relatorio
         If Detalhe_Data_Fim.Valor_Salvar Is Nothing Then Detalhe_Data_Fim.Valor_Salvar = Date.Today
     End Sub
 
-    ''' <summary>The sale with its products and services totalled from the items chosen alone.</summary>
+    ''' <summary>The sale with its products and services totalled from the items chosen alone, and the commissioned person they name.</summary>
     Public Shared Function Venda_Dos_Itens(Venda As Movimento, Itens As IEnumerable(Of View_Movimento_Prod_Serv)) As Movimento
         Dim Servico = CStr(Ler_Codigo(Enumerador.Tipos_Prod_Serv.Servico))
         Return New Movimento With {.Ordem = Venda.Ordem, .Sequencia = Venda.Sequencia, .Data = Venda.Data, .Ordem_Cli_For = Venda.Ordem_Cli_For,
-                                   .Ordem_Comissionado = Venda.Ordem_Comissionado, .Ordem_Vendedor1 = Venda.Ordem_Vendedor1, .Ordem_Vendedor2 = Venda.Ordem_Vendedor2,
+                                   .Ordem_Comissionado = Classe_Comissoes_Por_Venda_Relatorio.Comissionado_Dos_Itens(Itens.OrderBy(Function(I) I.Numero_Linha).Select(Function(I) I.Ordem_Comissionado), 0),
+                                   .Ordem_Vendedor1 = Venda.Ordem_Vendedor1, .Ordem_Vendedor2 = Venda.Ordem_Vendedor2,
                                    .Preco_Total_Prod = Itens.Where(Function(I) I.Tipo <> Servico).Sum(Function(I) I.Preco_Total_Com_Desconto),
                                    .Preco_Total_Serv = Itens.Where(Function(I) I.Tipo = Servico).Sum(Function(I) I.Preco_Total_Com_Desconto)}
     End Function
@@ -74,17 +75,11 @@ Public Class Classe_Comissoes_Simples_Movimento_Relatorio
             Dim Vendedor = Chave_Filtro(Detalhe_Vendedor), Comissionado = Chave_Filtro(Detalhe_Comissionado)
             Dim Classe = Chave_Filtro(Detalhe_Classe), Subclasse = Chave_Filtro(Detalhe_SubClasse), Familia = Chave_Filtro(Detalhe_Familia), Grupo = Chave_Filtro(Detalhe_Grupos)
             Dim P1 = Chave_Filtro(Detalhe_Pesquisa_1), P2 = Chave_Filtro(Detalhe_Pesquisa_2), P3 = Chave_Filtro(Detalhe_Pesquisa_3)
-            Dim Saida = CStr(Ler_Codigo(Enumerador.Tipos_Operacao.Saida))
             Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
                 Dim Itens = (From I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking()
-                             Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
-                             Join V In Contexto.Set(Of View_Movimento_Pesquisa)() On V.Ordem_Movimento Equals M.Ordem
-                             Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
+                             Join M In Classe_Comissoes_Por_Venda_Relatorio.Consulta_Vendas(Contexto, Filial, Inicio, Fim, Vendedor, 0) On I.Ordem_Movimento Equals M.Ordem
                              Join P In Contexto.Set(Of Prod_Serv)() On I.Ordem_Prod_Serv Equals CType(P.Ordem, Integer?)
-                             Where M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso O.Movimenta_Comissao <> 0 AndAlso Not I.Linha_Excluida AndAlso
-                                   (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso M.Data >= Inicio AndAlso M.Data < Fim AndAlso
-                                   (Vendedor = 0 OrElse M.Ordem_Vendedor1 = Vendedor OrElse M.Ordem_Vendedor2 = Vendedor) AndAlso
-                                   (Comissionado = 0 OrElse M.Ordem_Comissionado = Comissionado) AndAlso
+                             Where Not I.Linha_Excluida AndAlso (Comissionado = 0 OrElse I.Ordem_Comissionado = Comissionado) AndAlso
                                    (Classe = 0 OrElse P.Ordem_Classe = Classe) AndAlso (Subclasse = 0 OrElse P.Ordem_Subclasse = Subclasse) AndAlso
                                    (Familia = 0 OrElse P.Ordem_Familia = Familia) AndAlso (Grupo = 0 OrElse P.Ordem_Grupo = Grupo) AndAlso
                                    (P1 = 0 OrElse P.Ordem_Pesquisa1 = P1) AndAlso (P2 = 0 OrElse P.Ordem_Pesquisa2 = P2) AndAlso (P3 = 0 OrElse P.Ordem_Pesquisa3 = P3)

@@ -102,13 +102,14 @@ Public Class Classe_Vendas_Por_Tipo_De_Recebimento_Por_Vendedor
         Dim Saida = CStr(Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Saida))
         Dim Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber)
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
-            Dim Lidos = (From R In Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().AsNoTracking()
-                         Join M In Contexto.Set(Of Movimento)() On R.Ordem_Movimento Equals M.Ordem
-                         Where M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso
-                               R.Pagar_Receber = Receber AndAlso M.Ordem_Filial = Filial AndAlso R.Data >= Inicio AndAlso R.Data < Fim
-                         Select R, M).ToList().
-                         Select(Function(L) New With {L.R, .Vendedor = Vendedor_Da_Venda(L.M, De)}).
-                         Where(Function(L) L.Vendedor <> 0 AndAlso (Vendedor = 0 OrElse L.Vendedor = Vendedor)).ToList()
+            Dim Lidos_Banco = (From R In Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().AsNoTracking()
+                               Join M In Contexto.Set(Of Movimento)() On R.Ordem_Movimento Equals M.Ordem
+                               Where M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso
+                                     R.Pagar_Receber = Receber AndAlso M.Ordem_Filial = Filial AndAlso R.Data >= Inicio AndAlso R.Data < Fim
+                               Select R, M).ToList()
+            If De = Vendedor_Relatorio_Comissoes.Comissionado Then Classe_Comissoes_Por_Venda_Relatorio.Ler_Comissionados(Contexto, Lidos_Banco.Select(Function(L) L.M), Vendedor)
+            Dim Lidos = Lidos_Banco.Select(Function(L) New With {L.R, .Vendedor = Vendedor_Da_Venda(L.M, De)}).
+                Where(Function(L) L.Vendedor <> 0 AndAlso (Vendedor = 0 OrElse L.Vendedor = Vendedor)).ToList()
             Dim Ordens_Vendedores = Lidos.Select(Function(L) L.Vendedor).Distinct().ToList()
             Dim Nomes As Dictionary(Of Integer, String)
             If De = Vendedor_Relatorio_Comissoes.Comissionado Then
