@@ -4,8 +4,8 @@ Imports S9_Utilitarios_Dados
 
 ''' <summary>
 ''' Report of the employees: all of them, or the one chosen in Detalhe_Funcionario, the sellers,
-''' technicians and active ones as the screen's boxes ask, by name, code or nickname, for the branch
-''' chosen in Detalhe_Filial (printed in the header).
+''' technicians and active ones as the screen's boxes ask, by name, code or nickname, of the branch
+''' chosen in Detalhe_Filial (all when none; printed in the header).
 ''' </summary>
 Public Class Classe_Funcionarios_Relatorio
     Inherits S9Classe_Dados(Of Funcionarios)
@@ -25,13 +25,22 @@ Public Class Classe_Funcionarios_Relatorio
     Public Property Ordem As Integer
 
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
-        Return Escolher(Contexto_Pesquisa.Set(Of Funcionarios)(), CInt(If(Detalhe_Funcionario.Valor_Salvar, 0)), Vendedores, Tecnicos, Ativos, Ordem)
+        Return Escolher(Contexto_Pesquisa.Set(Of Funcionarios)(), Contexto_Pesquisa.Set(Of Funcionarios_Filiais)(), CInt(If(Detalhe_Funcionario.Valor_Salvar, 0)),
+                        CInt(If(Detalhe_Filial.Valor_Salvar, 0)), Vendedores, Tecnicos, Ativos, Ordem)
     End Function
 
-    ''' <summary>The employees of the filters (Ordem_Funcionario 0: all), in the order chosen.</summary>
-    Public Shared Function Escolher(Linhas As IQueryable(Of Funcionarios), Ordem_Funcionario As Integer, Vendedor As Integer, Tecnico As Integer, Ativo As Integer, Ordem As Integer) As IQueryable(Of Funcionarios)
+    ''' <summary>
+    ''' The employees of the filters (Ordem_Funcionario, Filial 0: all), in the order chosen. The employees of a branch are
+    ''' those who may log into it (Classe_Filial.Acesso_Permitido): a superuser; else one not restricted from it
+    ''' (Funcionarios_Filiais not Permitido) who may use every branch (Filial_Todas) or is allowed this one.
+    ''' </summary>
+    Public Shared Function Escolher(Linhas As IQueryable(Of Funcionarios), Filiais As IQueryable(Of Funcionarios_Filiais), Ordem_Funcionario As Integer, Filial As Integer,
+                                    Vendedor As Integer, Tecnico As Integer, Ativo As Integer, Ordem As Integer) As IQueryable(Of Funcionarios)
         Dim Consulta = Linhas.
             Where(Function(F) (Ordem_Funcionario = 0 OrElse F.Ordem = Ordem_Funcionario) AndAlso
+                              (Filial = 0 OrElse F.Superusuario OrElse
+                               (Not Filiais.Any(Function(R) R.Ordem_Funcionario = F.Ordem AndAlso R.Ordem_Filial = Filial AndAlso Not R.Permitido) AndAlso
+                                (F.Filial_Todas OrElse Filiais.Any(Function(R) R.Ordem_Funcionario = F.Ordem AndAlso R.Ordem_Filial = Filial AndAlso R.Permitido)))) AndAlso
                               (Vendedor = 0 OrElse F.Vendedor = (Vendedor = 1)) AndAlso
                               (Tecnico = 0 OrElse F.Tecnico = (Tecnico = 1)) AndAlso
                               (Ativo = 0 OrElse F.Inativo = (Ativo = 2)))
