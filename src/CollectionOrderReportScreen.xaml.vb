@@ -38,6 +38,12 @@ Partial Public Class CollectionOrderReportScreen
             'Ocuta espera
             Modulo_Animacoes.Ocultar_Tela(ctrlEspera)
 
+        Catch ex As S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco
+
+            ' The carrier is required: its box shows the message and gets the focus back.
+            Detalhe_Transporte.Mensagem_Erro = ex.Message
+            Modulo_Animacoes.Ocultar_Tela(ctrlEspera, Foco:=Detalhe_Transporte, Call_Back:=Sub() MostrarErro(ex))
+
         Catch ex As Exception
 
             ' Any failure hides the wait animation first, then shows the error from the callback.

@@ -68,7 +68,7 @@ Public Class CollectionOrderReportScreen
     ''' </summary>
     Private Async Sub Imprimir()
         Try
-
+            Await _Btn_Imprimir_Click()
         Catch ex As Exception
             ' The message opens in a modal dialog over this screen.
             Dialogo.Exibir(Tela_Raiz,
