@@ -353,6 +353,14 @@ Partial Public Class Tela_Rel_Logs
             'Animação de exibição
             S9_Funcoes.Modulo_Animacoes.Exibir_Tela(circulo, Me.Tela_Raiz, Me.Tela_Em_Si, False, 300, 0, True, Sub() circulo.Ativo = True, Nothing, True, Nothing)
 
+            ' The report opens over the screen; the circle goes when it is up (or when opening fails).
+            Try
+                S9_Classes.Relatorio.Retorno_Foco = Me.btnImprimir
+                Me.Controlador.Abrir_Relatorios()
+            Finally
+                S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(circulo)
+            End Try
+
         End If
 
     End Sub
