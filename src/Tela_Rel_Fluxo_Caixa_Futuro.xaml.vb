@@ -90,7 +90,7 @@ Partial Public Class FluxoCaixaFuturoScreen
             Case Key.P
                 If CTRL = True Then
                     If btnImprimir.IsEnabled = True Then
-                        Me.Imprimir()
+                        btnImprimir_Click(btnImprimir, New RoutedEventArgs())
                     End If
                 End If
             Case Key.Escape
