@@ -114,6 +114,8 @@ Partial Public Class S9DbContext
             Modelo.RegisterEntityType(Tipo)
         Next
         Modelo.Types().Configure(Sub(Tabela) Tabela.HasKey("Ordem"))
+        ' A movement's search row carries the movement's key (the searches open the movement by it).
+        Modelo.Entity(Of View_Movimento_Pesquisa)().Property(Function(V) V.Ordem).HasDatabaseGeneratedOption(ComponentModel.DataAnnotations.Schema.DatabaseGeneratedOption.None)
         ' datetime2 holds every Date value, the empty one included.
         Modelo.Properties(Of DateTime)().Configure(Sub(Campo) Campo.HasColumnType("datetime2"))
     End Sub

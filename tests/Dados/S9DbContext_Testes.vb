@@ -14,6 +14,11 @@ Public Class S9DbContext_Testes
 
             Assert.Equal(S9DbContext.Tipos_Entidades().Select(Function(T) T.Name).OrderBy(Function(N) N), Tabelas.Select(Function(T) T.ElementType.Name).OrderBy(Function(N) N))
             Assert.All(Tabelas, Sub(T) Assert.Equal({"Ordem"}, T.ElementType.KeyMembers.Select(Function(K) K.Name)))
+
+            ' A movement's search row is written under the movement's own key, which the searches open it by.
+            Dim Script = Objetos.CreateDatabaseScript()
+            Assert.Matches("(?i)create table \[dbo\]\.\[Movimento\] \(\s*\[Ordem\] \[int\] not null identity", Script)
+            Assert.Matches("(?i)create table \[dbo\]\.\[View_Movimento_Pesquisa\] \(\s*\[Ordem\] \[int\] not null,", Script)
         End Using
     End Sub
 

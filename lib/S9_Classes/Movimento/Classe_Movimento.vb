@@ -694,6 +694,7 @@ Public MustInherit Class Classe_Movimento
         ' The row keeps who held the movement when it was read (the screen decides by it); the
         ' current employee takes it now when it was free, or waits in its queue.
         Controlador_Checkout.Tomar_Movimento(Linha.Ordem)
+        Ler_Operacao_Pesquisa()
         Guardar_Linha_Original()
         If Linha.Ordem_Filial <> 0 AndAlso Controlador_Operacoes IsNot Nothing Then RaiseEvent Concluiu_Acha1_Operacao()
         Movimento_Alterado = False
@@ -733,6 +734,7 @@ Public MustInherit Class Classe_Movimento
             End If
             Controlador_Itens.Preparar_Gravacao(Contexto_Linha, Linha.Ordem)
             MyBase.Gravar_Linha()
+            Gravar_Pesquisa()
             If _Controlador_Documentos_Fiscais IsNot Nothing Then _Controlador_Documentos_Fiscais.Gravar_Nota_Consumidor(Linha.Ordem)
             If _Controlador_DAV IsNot Nothing Then _Controlador_DAV.Gravar(Linha.Ordem)
             Movimento_Alterado = False
@@ -742,6 +744,41 @@ Public MustInherit Class Classe_Movimento
             Exit Sub
         End Try
         RaiseEvent Gravacao_Concluida(Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' Keeps the movement's search row (View_Movimento_Pesquisa, under the movement's key) as the movement was written:
+    ''' its number, person, operation and kind, branch, seller, note model and effected flags, which the movement
+    ''' searches, the reports and the reading of the movement (its operation, Acha1) go by.
+    ''' </summary>
+    Private Sub Gravar_Pesquisa()
+        Dim Ordem = Linha.Ordem, Cli_For = Linha.Ordem_Cli_For
+        Dim Pesquisas = Contexto_Linha.Set(Of View_Movimento_Pesquisa)()
+        Dim Pesquisa = Pesquisas.FirstOrDefault(Function(V) V.Ordem = Ordem)
+        If Pesquisa Is Nothing Then Pesquisa = Pesquisas.Add(New View_Movimento_Pesquisa With {.Ordem = Ordem})
+        Dim Pessoa = Contexto_Linha.Set(Of Cli_For)().Where(Function(C) C.Ordem = Cli_For).Select(Function(C) New With {C.Codigo, C.Nome}).FirstOrDefault()
+        Dim Operacao = If(_Controlador_Operacoes Is Nothing, Nothing, _Controlador_Operacoes.Linha)
+        With Pesquisa
+            .Ordem_Movimento = Ordem : .Sequencia = Linha.Sequencia : .Numero = CStr(Linha.Sequencia) : .Data = Linha.Data
+            .Ordem_Cli_For = Cli_For : .Codigo = Pessoa?.Codigo : .Nome = Pessoa?.Nome
+            If Operacao IsNot Nothing AndAlso Operacao.Ordem <> 0 Then .Ordem_Operacao = Operacao.Ordem
+            .Tipo = If(Operacao IsNot Nothing AndAlso Operacao.Ordem <> 0, Operacao.Tipo, Linha.Tipo_Operacao)
+            .Tipo_Operacao = Linha.Tipo_Operacao : .Entrada_Saida = Linha.Entrada_Saida : .Ordem_Filial = Linha.Ordem_Filial
+            .Ordem_Vendedor1 = Linha.Ordem_Vendedor1 : .Modelo_Nota = Linha.Modelo_Nota
+            .Estoque_Efetivado = Linha.Efetivado_Estoque.GetValueOrDefault() : .Financeiro_Efetivado = Linha.Efetivado_Financeiro
+            .Desefetivado = Linha.Desefetivado_Estoque OrElse Linha.Desefetivado_Financeiro
+        End With
+        Contexto_Linha.SaveChanges()
+    End Sub
+
+    ''' <summary>The operation of the movement read (kept on its search row, Gravar_Pesquisa) is read back, its kind as the movement keeps it.</summary>
+    Private Sub Ler_Operacao_Pesquisa()
+        Dim Ordem = Linha.Ordem
+        Dim Ordem_Operacao = Contexto_Linha.Set(Of View_Movimento_Pesquisa)().Where(Function(V) V.Ordem = Ordem).Select(Function(V) V.Ordem_Operacao).FirstOrDefault()
+        If Ordem_Operacao = 0 OrElse (Controlador_Operacoes.Linha IsNot Nothing AndAlso Controlador_Operacoes.Linha.Ordem = Ordem_Operacao) Then Exit Sub
+        Dim Tipo = Linha.Tipo_Operacao
+        Controlador_Operacoes.Acha1_Movimento_Ordem(Ordem_Operacao)
+        Linha.Tipo_Operacao = Tipo
     End Sub
 
     ''' <summary>The number (Sequencia) of a new movement of the branch: the branch's highest number, plus one.</summary>

@@ -73,7 +73,7 @@ Public Class Classe_Movimento_Importa_Saidas
                 Contexto.SaveChanges()
                 Dim Ordem = Arquivo.Movimento.Ordem
                 If Arquivo.Pesquisa IsNot Nothing Then
-                    Arquivo.Pesquisa.Ordem = 0
+                    Arquivo.Pesquisa.Ordem = Ordem
                     Arquivo.Pesquisa.Ordem_Movimento = Ordem
                     Contexto.Set(Of View_Movimento_Pesquisa)().Add(Arquivo.Pesquisa)
                 End If
