@@ -220,6 +220,10 @@ Public Class DockableScreen3
         Try
             Await Me.Dispatcher.InvokeAsync(
                 Sub()
+                    ' The settlement's movements are written first; a refusal reaches the catch blocks below.
+                    Me.Controlador.Consignar(Ordem_Tabela_Preco)
+                    Me._DChecker.Start()
+
                     ' With OCULTAR_OPERACOES set, the screen resets through the same path as the
                     ' Recomeçar button, unsaved-changes prompt included, and nothing below runs.
                     If Me.Controlador.Controlador_Configuracao.OCULTAR_OPERACOES = True Then

@@ -1,3 +1,5 @@
+Imports JaltaRio_Funcoes
+Imports S9_Ambiente
 Imports S9_Classes
 Imports Xunit
 
@@ -13,6 +15,26 @@ Public Class Consignacao_Acerto_Testes
         Assert.Equal(7.5D, Item.Valor_Efetivado)
         Item.Quantidade_Consignada = 1
         Assert.Throws(Of S9_Excecao.Consignacao.Saldo_ErradoException)(Sub() Item.Validar_Saldo())
+    End Sub
+
+    <Fact>
+    Public Sub Acerto_Grava_Devolucao_Venda_E_Nova_Consignacao_E_O_Saldo_Nao_Conta_Duas_Vezes()
+        Dim Item As New Consignacao_AcertoDetalhe With {.Prod_Serv_Codigo = "10", .Quantidade_Saldo = 10}
+        Item.Quantidade_Devolvida = 3
+        Item.Quantidade_Efetivada = 2
+        Item.Quantidade_Consignada = 4
+        Dim Saida = Enumerador.Tipos_Operacao.Saida
+        Dim Documentos = Classe_Consignacao.Documentos_Acerto(Saida, {Item, New Consignacao_AcertoDetalhe With {.Quantidade_Saldo = 1}})
+
+        ' What is consigned again comes back from the old consignments and goes out in the new one.
+        Assert.Equal({"Devolucao E 7", "Efetivacao S 2", "Consignacao S 4"},
+                     Documentos.Select(Function(D) D.Documento.ToString() & " " & If(D.Entrada, "E", "S") & " " & D.Quantidades.Single().Value))
+
+        ' The balance the search reads back: the old consignment of 10 and the settlement's movements, by their direction and kind.
+        Dim Codigo = Function(Entrada As Boolean) CStr(Ex_Enumeradores.Ler_Codigo(If(Entrada, Enumerador.Tipos_Operacao.Entrada, Saida)))
+        Dim Movimentos = {(Codigo(False), CStr(Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Saida.Consignado)), 10D)}.
+            Concat(Documentos.Select(Function(D) (Codigo(D.Entrada), D.Tipo_Operacao, D.Quantidades.Single().Value)))
+        Assert.Equal(5D, Classe_Consignacao.Saldo_Consignado(Movimentos.Select(Function(M) (Classe_Consignacoes_Relatorios.Tipo_Movimento(Saida, M.Item1, M.Item2), M.Item3))))
     End Sub
 
 End Class

@@ -6,6 +6,7 @@ Imports S9_Ambiente.Enumerador.Movimento.Consignacao
 Imports S9_Classe_Dados
 Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
+Imports Tipo_Movimento = S9_Classes.Classe_Consignacoes_Relatorios.Tipos_Movimento_Consignacao
 
 ''' <summary>
 ''' The settlement of the goods consigned to a customer (outputs) or by a supplier (inputs), J042. Choosing the
@@ -14,6 +15,7 @@ Imports S9_Utilitarios_Dados
 ''' informed in the grid, by keyboard (Define_Item_Lancamento, Confirma_Item_Lancamento, Cancela_Item_Lancamento) or by
 ''' the reader: each read adds one to the column of the reader mode (Tipo_Lancamento_Leitor), and the modes that start
 ''' from the balance first move it all to their column (Transferir_Quantidade_Saldo_Coluna_Tipo_Lancamento_Leitor).
+''' Consignar writes the settlement: the return, the sale (purchase) and the new consignment, as movements.
 ''' </summary>
 Public Class Classe_Consignacao
     Inherits BindableBase
@@ -178,15 +180,6 @@ Public Class Classe_Consignacao
 
 #Region "Search"
 
-    Private Function Codigos_Operacao() As (Consignado As String, Efetivado As String, Devolvido As String)
-        If Entrada_Saida = Enumerador.Tipos_Operacao.Entrada Then
-            Return (CStr(Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Entrada.Consignado)), CStr(Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Entrada.Compra_Consignado)),
-                    CStr(Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Entrada.Devolucao_Consignado)))
-        End If
-        Return (CStr(Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Saida.Consignado)), CStr(Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Saida.Venda_Consignado)),
-                CStr(Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Saida.Devolucao_Consignado)))
-    End Function
-
     ''' <summary>
     ''' Reads the balance consigned to the customer chosen, one line per product (colour, size, edition): what its
     ''' consignments hold less what was already sold or returned from them; the product chosen alone when there is one.
@@ -197,21 +190,18 @@ Public Class Classe_Consignacao
             Lista = New ObservableCollection(Of Consignacao_AcertoDetalhe)
             Exit Sub
         End If
-        Dim Codigos = Codigos_Operacao()
-        Dim Consignado = Codigos.Consignado, Efetivado = Codigos.Efetivado, Devolvido = Codigos.Devolvido
         Dim Produto = If(Prod_Serv_Busca Is Nothing, 0, Prod_Serv_Busca.Ordem)
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
-            Dim Movimentos = Movimentos_Consignacao(Contexto, Cliente).Where(Function(M) M.Tipo = Consignado OrElse M.Tipo = Efetivado OrElse M.Tipo = Devolvido).
-                                                           Distinct().ToList().ToDictionary(Function(M) M.Ordem, Function(M) M.Tipo)
+            Dim Movimentos = Movimentos_Consignacao(Contexto, Cliente, Entrada_Saida)
             Dim Ordens = Movimentos.Keys.ToList()
             Dim Itens = Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking().
                 Where(Function(I) Ordens.Contains(I.Ordem_Movimento) AndAlso Not I.Linha_Excluida AndAlso (Produto = 0 OrElse I.Ordem_Prod_Serv = Produto)).ToList()
             Lista = New ObservableCollection(Of Consignacao_AcertoDetalhe)(
                 Itens.GroupBy(Function(I) New With {Key .Produto = If(I.Ordem_Prod_Serv, 0), Key I.Ordem_Cor, Key I.Ordem_Tamanho, Key I.Ordem_Edicao}).
                 Select(Function(G)
-                           Dim Ultimo = G.Where(Function(I) Movimentos(I.Ordem_Movimento) = Consignado).OrderByDescending(Function(I) I.Ordem).FirstOrDefault()
+                           Dim Ultimo = G.Where(Function(I) Movimentos(I.Ordem_Movimento) = Tipo_Movimento.Consignacao).OrderByDescending(Function(I) I.Ordem).FirstOrDefault()
                            Dim Base = If(Ultimo, G.First())
-                           Dim Saldo = G.Sum(Function(I) If(Movimentos(I.Ordem_Movimento) = Consignado, I.Quantidade, -I.Quantidade))
+                           Dim Saldo = Saldo_Consignado(G.Select(Function(I) (Movimentos(I.Ordem_Movimento), I.Quantidade)))
                            Return New Consignacao_AcertoDetalhe With {
                                .Ordem_Prod_Serv = G.Key.Produto, .Prod_Serv_Codigo = Base.Codigo, .Prod_Serv_Nome = Base.Nome, .Prod_Serv_Tipo = Base.Tipo,
                                .Ordem_Cor = G.Key.Ordem_Cor, .Cores_Codigo = If(Base.Codigo_Cor, ""), .Ordem_Tamanho = G.Key.Ordem_Tamanho, .Tamanhos_Codigo = If(Base.Codigo_Tamanho, ""),
@@ -226,28 +216,27 @@ Public Class Classe_Consignacao
         Atualiza_Calculados()
     End Sub
 
-    ''' <summary>
-    ''' The customer's movements with the kind of their operation (Operacoes.Tipo, through the movement's search row).
-    ''' </summary>
-    Private Shared Function Movimentos_Consignacao(Contexto As S9DbContext, Cliente As Integer) As IQueryable(Of Movimento_Tipo_Consignacao)
-        Return From M In Contexto.Set(Of Movimento)()
-               Join V In Contexto.Set(Of View_Movimento_Pesquisa)() On V.Ordem_Movimento Equals M.Ordem
-               Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
-               Where M.Ordem_Cli_For = Cliente
-               Select New Movimento_Tipo_Consignacao With {.Ordem = M.Ordem, .Tipo = O.Tipo}
+    ''' <summary>What a product's movements leave consigned: its consignments less its returns and sales (purchases).</summary>
+    Public Shared Function Saldo_Consignado(Movimentos As IEnumerable(Of (Tipo As Tipo_Movimento, Quantidade As Decimal))) As Decimal
+        Return Movimentos.Sum(Function(M) If(M.Tipo = Tipo_Movimento.Consignacao, M.Quantidade, If(M.Tipo = Tipo_Movimento.Nenhum, 0D, -M.Quantidade)))
     End Function
 
-    Private Class Movimento_Tipo_Consignacao
-        Public Property Ordem As Integer
-        Public Property Tipo As String
-    End Class
+    ''' <summary>
+    ''' The customer's movements (not deleted) that are consignments, returns or sales of consigned goods of the side, by
+    ''' the direction and kind the movement keeps (Entrada_Saida, Tipo_Operacao), as the consignment report tells them.
+    ''' </summary>
+    Private Shared Function Movimentos_Consignacao(Contexto As S9DbContext, Cliente As Integer, Lado As Enumerador.Tipos_Operacao) As Dictionary(Of Integer, Tipo_Movimento)
+        Return Contexto.Set(Of Movimento)().AsNoTracking().Where(Function(M) M.Ordem_Cli_For = Cliente AndAlso Not M.Apagado).
+            Select(Function(M) New With {M.Ordem, M.Entrada_Saida, M.Tipo_Operacao}).ToList().
+            Select(Function(M) New With {M.Ordem, .Tipo = Classe_Consignacoes_Relatorios.Tipo_Movimento(Lado, M.Entrada_Saida, M.Tipo_Operacao)}).
+            Where(Function(M) M.Tipo <> Tipo_Movimento.Nenhum).ToDictionary(Function(M) M.Ordem, Function(M) M.Tipo)
+    End Function
 
     ''' <summary>The serial numbers of the product consigned to the customer chosen (their key and number).</summary>
     Public Function Series_Consignadas(Ordem_Prod_Serv As Integer) As List(Of KeyValuePair(Of Integer, String))
         Dim Cliente = Classe_Consignacao_Configuracoes.Ordem(Detalhe_Cli_For_Busca)
-        Dim Consignado = Codigos_Operacao().Consignado
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
-            Dim Movimentos = Movimentos_Consignacao(Contexto, Cliente).Where(Function(M) M.Tipo = Consignado).Select(Function(M) M.Ordem)
+            Dim Movimentos = Movimentos_Consignacao(Contexto, Cliente, Entrada_Saida).Where(Function(M) M.Value = Tipo_Movimento.Consignacao).Select(Function(M) M.Key).ToList()
             Return Contexto.Set(Of View_Movimento_Prod_Serv_Serie)().AsNoTracking().
                 Where(Function(S) S.Ordem_Prod_Serv = Ordem_Prod_Serv AndAlso Movimentos.Contains(S.Ordem_Movimento)).
                 Select(Function(S) New With {S.Ordem_Prod_Serv_Serie, S.Serie}).Distinct().ToList().
@@ -377,6 +366,128 @@ Public Class Classe_Consignacao
         Next
         Atualiza_Calculados()
     End Sub
+
+#End Region
+
+#Region "Settlement"
+
+    ''' <summary>The documents a settlement writes: the return, the sale (purchase, for inputs) and the new consignment.</summary>
+    Public Enum Documento_Acerto
+        Devolucao
+        Efetivacao
+        Consignacao
+    End Enum
+
+    ''' <summary>
+    ''' Writes the settlement, dated Data_Acerto, with the operations chosen: the return of what comes back, the sale
+    ''' (purchase) of what was kept and the new consignment of what goes on, each effected in stock as the settings say
+    ''' (EFETIVAR_*), and keeps their sequences (Sequencia_*_Gerada). The price table given (the search had none) prices
+    ''' the items. What is not informed stays consigned.
+    ''' </summary>
+    Public Sub Consignar(Ordem_Tabela_Preco As Integer)
+        Sequencia_Devolucao_Gerada = 0
+        Sequencia_Efetivacao_Gerada = 0
+        Sequencia_Consignacao_Gerada = 0
+        If Not Data_Acerto.HasValue Then Throw New Campo_Obrigatorio_Branco("Data de Acerto", "O campo 'Data de Acerto' deve ser preenchido.")
+        For Each Item In Lista
+            Item.Validar_Saldo()
+        Next
+        Dim Entrada = Entrada_Saida = Enumerador.Tipos_Operacao.Entrada
+        Dim Lado = If(Entrada, "Entrada", "Saída")
+        With Controlador_Configuracao
+            Dim Operacoes As New Dictionary(Of Documento_Acerto, (Ordem As Integer, Campo As String, Efetivar As Boolean)) From {
+                {Documento_Acerto.Devolucao, (Classe_Consignacao_Configuracoes.Ordem(Detalhe_Operacao_Devolucao), "Devolução - " & If(Entrada, "Saída", "Entrada"), .EFETIVAR_DEVOLUCAO)},
+                {Documento_Acerto.Efetivacao, (Classe_Consignacao_Configuracoes.Ordem(Detalhe_Operacao_Venda), "Operação de " & If(Entrada, "Compra", "Venda") & " de Produtos Consignados - " & Lado, .EFETIVAR_COMPRA_VENDA)},
+                {Documento_Acerto.Consignacao, (Classe_Consignacao_Configuracoes.Ordem(Detalhe_Operacao_Consignacao), "Operação de Nova Consignação - " & Lado, .EFETIVAR_NOVA_CONSIGNACAO)}}
+            Dim Sequencias = Gravar_Acerto(Entrada_Saida, Classe_Consignacao_Configuracoes.Ordem(Detalhe_Cli_For_Busca), Data_Acerto.Value.Date, Lista, Operacoes, Ordem_Tabela_Preco)
+            If Sequencias.Count = 0 Then Throw New Campo_Incorreto("Quantidade", "Nenhuma quantidade foi informada para o acerto.")
+            Dim Sequencia = Function(D As Documento_Acerto) If(Sequencias.ContainsKey(D), Sequencias(D), 0)
+            Sequencia_Devolucao_Gerada = Sequencia(Documento_Acerto.Devolucao)
+            Sequencia_Efetivacao_Gerada = Sequencia(Documento_Acerto.Efetivacao)
+            Sequencia_Consignacao_Gerada = Sequencia(Documento_Acerto.Consignacao)
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' The movements a settlement of the side makes from its lines, each with its direction and kind (as the search reads
+    ''' them back) and the quantity of each line: the return takes what comes back and what is consigned again (it leaves
+    ''' the old consignments, to go out in the new one), the sale (purchase) what was kept, the new consignment what goes
+    ''' on. Documents with no quantity are left out.
+    ''' </summary>
+    Public Shared Function Documentos_Acerto(Entrada_Saida As Enumerador.Tipos_Operacao, Itens As IEnumerable(Of Consignacao_AcertoDetalhe)) _
+        As List(Of (Documento As Documento_Acerto, Entrada As Boolean, Tipo_Operacao As String, Quantidades As List(Of KeyValuePair(Of Consignacao_AcertoDetalhe, Decimal))))
+        Dim Entrada = Entrada_Saida = Enumerador.Tipos_Operacao.Entrada
+        Dim Tipos As New Dictionary(Of Documento_Acerto, (Entrada As Boolean, Tipo As [Enum], Quantidade As Func(Of Consignacao_AcertoDetalhe, Decimal))) From {
+            {Documento_Acerto.Devolucao, (Not Entrada, If(Entrada, CType(Enumerador.Operacao_Saida.Devolucao_Consignado, [Enum]), Enumerador.Operacao_Entrada.Devolucao_Consignado),
+                                          Function(I) I.Quantidade_Devolvida + I.Quantidade_Consignada)},
+            {Documento_Acerto.Efetivacao, (Entrada, If(Entrada, CType(Enumerador.Operacao_Entrada.Compra_Consignado, [Enum]), Enumerador.Operacao_Saida.Venda_Consignado),
+                                           Function(I) I.Quantidade_Efetivada)},
+            {Documento_Acerto.Consignacao, (Entrada, If(Entrada, CType(Enumerador.Operacao_Entrada.Consignado, [Enum]), Enumerador.Operacao_Saida.Consignado),
+                                            Function(I) I.Quantidade_Consignada)}}
+        Return Tipos.Select(Function(T) (T.Key, T.Value.Entrada, CStr(Ex_Enumeradores.Ler_Codigo(T.Value.Tipo)),
+                                         Itens.Where(Function(I) T.Value.Quantidade(I) > 0).Select(Function(I) New KeyValuePair(Of Consignacao_AcertoDetalhe, Decimal)(I, T.Value.Quantidade(I))).ToList())).
+                     Where(Function(D) D.Item4.Count > 0).ToList()
+    End Function
+
+    ''' <summary>
+    ''' Writes the movements of a settlement of the party (Cliente) through the movement controllers, each of the
+    ''' operation given for it (refused, before anything is written, when missing or of the other direction, under its
+    ''' Campo), effected in stock when Efetivar; the price table given (0: none) prices the items. The sequence of each
+    ''' movement written.
+    ''' </summary>
+    Public Shared Function Gravar_Acerto(Entrada_Saida As Enumerador.Tipos_Operacao, Cliente As Integer, Data As Date, Itens As IEnumerable(Of Consignacao_AcertoDetalhe),
+                                         Operacoes As Dictionary(Of Documento_Acerto, (Ordem As Integer, Campo As String, Efetivar As Boolean)), Ordem_Tabela_Preco As Integer) As Dictionary(Of Documento_Acerto, Integer)
+        Dim Movimentos = Documentos_Acerto(Entrada_Saida, Itens).Select(
+            Function(D) (D.Documento, Movimento:=Montar_Movimento(D.Entrada, D.Tipo_Operacao, Operacoes(D.Documento).Ordem, Operacoes(D.Documento).Campo, Cliente, Data, D.Quantidades, Ordem_Tabela_Preco))).ToList()
+        Dim Sequencias As New Dictionary(Of Documento_Acerto, Integer)
+        For Each D In Movimentos
+            Dim Movimento = D.Movimento
+            If Operacoes(D.Documento).Efetivar AndAlso Movimento.Controlador_Operacoes.Linha.Movimenta_Estoque <> 0 Then
+                Classe_Movimento.Marcar_Estoque_Efetivado(Movimento.Linha, Movimento.Controlador_Itens.Lista_Produtos_Sem_Excluidos, True)
+            End If
+            Movimento.Gravar()
+            Sequencias(D.Documento) = Movimento.Linha.Sequencia
+        Next
+        Return Sequencias
+    End Function
+
+    ''' <summary>A new movement of the settlement (an entry or an exit of the current branch) with the items and quantities given.</summary>
+    Private Shared Function Montar_Movimento(Entrada As Boolean, Tipo_Operacao As String, Ordem_Operacao As Integer, Campo As String, Cliente As Integer, Data As Date,
+                                             Quantidades As List(Of KeyValuePair(Of Consignacao_AcertoDetalhe, Decimal)), Ordem_Tabela_Preco As Integer) As Classe_Movimento
+        If Ordem_Operacao = 0 Then Throw New Campo_Obrigatorio_Branco(Campo, "O campo '" & Campo & "' deve ser preenchido.")
+        Dim Movimento As Classe_Movimento = If(Entrada, New Classe_Movimento_Entrada_Tela_Entrada, CType(New Classe_Movimento_Saida_Tela_Saida, Classe_Movimento))
+        Movimento.Retorna_Se_Gerado_Pela_Consignacao = True
+        Movimento.Nova_Linha()
+        If Not Movimento.Controlador_Operacoes.Acha1_Movimento_Ordem(Ordem_Operacao) Then
+            Throw New Campo_Incorreto(Campo, "A operação informada em '" & Campo & "' não é uma operação de " & Movimento.Entrada_Saida_Minusculo & ".")
+        End If
+        ' The movement keeps the kind the consignment searches and report read it by, whatever the operation's own kind.
+        Movimento.Linha.Tipo_Operacao = Tipo_Operacao
+        Movimento.Linha.Ordem_Cli_For = Cliente
+        Movimento.Linha.Data = Data
+        For Each Par In Quantidades
+            Dim Item = Movimento.Controlador_Itens.Instanciar_Linha()
+            With Item.Linha_Banco_Dados
+                .Ordem_Prod_Serv = Par.Key.Ordem_Prod_Serv
+                .Codigo = Par.Key.Prod_Serv_Codigo
+                .Nome = Par.Key.Prod_Serv_Nome
+                .Tipo = Par.Key.Prod_Serv_Tipo
+                .Ordem_Cor = Par.Key.Ordem_Cor
+                .Codigo_Cor = Par.Key.Cores_Codigo
+                .Ordem_Tamanho = Par.Key.Ordem_Tamanho
+                .Codigo_Tamanho = Par.Key.Tamanhos_Codigo
+                .Ordem_Edicao = Par.Key.Ordem_Edicao
+                .Codigo_Edicao = Par.Key.Edicao_Codigo
+            End With
+            Item.Ordem_Tabela_Preco = Par.Key.Ordem_Tabela_Preco
+            Item.Preco_Unitario = Par.Key.Preco_Unitario
+            Item.Quantidade = Par.Value
+            Movimento.Controlador_Itens.Lista_Adiciona_Linha(Item)
+        Next
+        ' The movement's price table gives its items that table's prices (Classe_Movimento.Aplicar_Tabela_Preco).
+        If Ordem_Tabela_Preco <> 0 Then Movimento.Linha.Ordem_Tabela_Preco = Ordem_Tabela_Preco
+        Return Movimento
+    End Function
 
 #End Region
 
