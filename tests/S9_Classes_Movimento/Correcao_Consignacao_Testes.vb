@@ -26,4 +26,16 @@ Public Class Correcao_Consignacao_Testes
         Assert.Equal(1D, Todas(1).Saldo)
     End Sub
 
+    <Fact>
+    Public Sub Concluir_Vende_O_Informado_E_Devolve_O_Resto_Do_Saldo()
+        Dim Consignado As New Linha_Consignacao_Relatorio With {.Sequencia = 10, .Data = #5/2/2026#, .Ordem_Cli_For = 1, .Ordem_Prod_Serv = 7, .Codigo = "7", .Enviado = 5}
+        Dim Tipo = Classe_Consignacoes_Relatorios.Tipos_Movimento_Consignacao.Devolucao
+        Dim Consignacao = Classe_Correcao_Consignacoes.Montar_Consignacoes({Consignado}, {(1, 7, 0, 0, 0, #5/20/2026#, Tipo, 1D)}, True).Single()
+        Consignado.Vendido += 3
+        Consignacao.Calcular_Saldo_Consignacoes_Abertas()
+
+        Dim Documentos = Classe_Consignacao.Documentos_Acerto(S9_Ambiente.Enumerador.Tipos_Operacao.Saida, Consignacao.Itens_Conclusao())
+        Assert.Equal({"Devolucao True 1", "Efetivacao False 3"}, Documentos.Select(Function(D) D.Documento.ToString() & " " & D.Entrada & " " & D.Quantidades.Single().Value))
+    End Sub
+
 End Class

@@ -11,11 +11,12 @@ Namespace Outros.Correcao_Erros.Correcao_Consignacoes
 
     ''' <summary>
     ''' The consignment correction, J043: the consignments of the party chosen, of outputs (Entrada_Saida Saida) or of
-    ''' inputs (Entrada) as the consignment report reads them, each with its balance; no data links a return or a sale to
+    ''' inputs (Entrada) as the consignment report tells them, each with its balance; no data links a return or a sale to
     ''' the consignment it settles, so the party's returns and sales of a product count against its oldest consignments.
     ''' Localizar reads them (all, or only those with a balance) a page at a time; Marcar_Corrigir marks those of the page
-    ''' still open; Concluir checks the marks and the operations the option chosen needs. No data records a concluded
-    ''' consignment or a withdrawal, so nothing is written.
+    ''' still open; Concluir checks the marks and the operations the option chosen needs and, to conclude the marked
+    ''' (Opcao_Retirar_Concluir), writes their balance as the settlement does: what was informed as sold by the
+    ''' effectivation operation, the rest by the return operation.
     ''' </summary>
     Public Class Classe_Correcao_Consignacoes
         Inherits BindableBase
@@ -31,6 +32,8 @@ Namespace Outros.Correcao_Erros.Correcao_Consignacoes
         Private _Consignacoes As New List(Of Linha_Correcao)
         Private _Pagina_Atual As Integer
         Private _Ultima_Pagina As Boolean = True
+        Private _Ordem_Cli_For As Integer
+        Private _Lado As Enumerador.Tipos_Operacao
 
         Public Property Entrada_Saida As Enumerador.Tipos_Operacao
             Get
@@ -112,6 +115,8 @@ Namespace Outros.Correcao_Erros.Correcao_Consignacoes
                 If Cli_For = 0 Then Throw New Campo_Obrigatorio_Branco("Cliente", "O campo 'Cliente' deve ser preenchido.")
                 Dim Lado = Entrada_Saida, Somente_Aberto = Somente_Saldo_Aberto
                 _Consignacoes = Await Task.Run(Function() Ler_Consignacoes(Lado, Cli_For, Somente_Aberto))
+                _Ordem_Cli_For = Cli_For
+                _Lado = Lado
             End If
             Dim Paginas = Math.Max(1, CInt(Math.Ceiling(_Consignacoes.Count / Qtde_Por_Pagina)))
             Pagina = Math.Min(Math.Max(Pagina, 1), Paginas)
@@ -126,10 +131,8 @@ Namespace Outros.Correcao_Erros.Correcao_Consignacoes
             Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
                 Dim Lidos = (From I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking()
                              Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
-                             Join V In Contexto.Set(Of View_Movimento_Pesquisa)() On V.Ordem_Movimento Equals M.Ordem
-                             Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
                              Where Not I.Linha_Excluida AndAlso Not M.Apagado AndAlso M.Ordem_Cli_For = Cli_For AndAlso I.Ordem_Prod_Serv IsNot Nothing
-                             Select M.Sequencia, M.Data, M.Entrada_Saida, Tipo_Da_Operacao = O.Tipo, I.Ordem_Prod_Serv, I.Ordem_Cor, I.Ordem_Tamanho, I.Ordem_Edicao,
+                             Select M.Sequencia, M.Data, M.Entrada_Saida, Tipo_Da_Operacao = M.Tipo_Operacao, I.Ordem_Prod_Serv, I.Ordem_Cor, I.Ordem_Tamanho, I.Ordem_Edicao,
                                     I.Codigo, I.Nome, I.Quantidade, I.Preco_Unitario).ToList()
                 Dim Movimentos = Lidos.Select(Function(L) (L:=L, Tipo:=Classe_Consignacoes_Relatorios.Tipo_Movimento(Lado, L.Entrada_Saida, L.Tipo_Da_Operacao))).ToList()
                 Dim Consignados = Movimentos.Where(Function(X) X.Tipo = Tipo_Movimento.Consignacao).Select(
@@ -179,11 +182,23 @@ Namespace Outros.Correcao_Erros.Correcao_Consignacoes
             End If
         End Sub
 
-        ''' <summary>Checks that consignments are marked and that the option chosen has its operations.</summary>
-        Public Function Concluir() As Task
+        ''' <summary>
+        ''' Checks that consignments are marked and that the option chosen has its operations; to conclude the marked
+        ''' (Opcao_Retirar_Concluir), writes the effectivation and return of their balance (Itens_Conclusao) through the
+        ''' settlement's writer, effected in stock as the settlement's settings of the side say, and reads them again.
+        ''' </summary>
+        Public Async Function Concluir() As Task
             If Not _Consignacoes.Any(Function(C) C.Marcado) Then Throw New Campo_Incorreto("Marcar", "Nenhuma consignação foi marcada.")
             Verificar_Obrigatoriedade_Operacoes()
-            Return Task.CompletedTask
+            If Not Opcao_Retirar_Concluir Then Exit Function
+            Dim Itens = _Consignacoes.Where(Function(C) C.Marcado).SelectMany(Function(C) C.Itens_Conclusao()).ToList()
+            If Itens.Count = 0 Then Exit Function
+            Dim Configuracoes As New Classe_Consignacao_Configuracoes(_Lado)
+            Dim Operacoes As New Dictionary(Of Classe_Consignacao.Documento_Acerto, (Ordem As Integer, Campo As String, Efetivar As Boolean)) From {
+                {Classe_Consignacao.Documento_Acerto.Efetivacao, (Classe_Consignacao_Configuracoes.Ordem(Opcoes.Detalhe_Operacao_Efetivacao), "Operação Efetivação", Configuracoes.EFETIVAR_COMPRA_VENDA)},
+                {Classe_Consignacao.Documento_Acerto.Devolucao, (Classe_Consignacao_Configuracoes.Ordem(Opcoes.Detalhe_Operacao_Devolucao), "Operação Devolução", Configuracoes.EFETIVAR_DEVOLUCAO)}}
+            Classe_Consignacao.Gravar_Acerto(_Lado, _Ordem_Cli_For, Date.Today, Itens, Operacoes, 0)
+            Await Localizar(_Pagina_Atual, True)
         End Function
 
     End Class
