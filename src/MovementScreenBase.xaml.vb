@@ -293,6 +293,7 @@ Partial Public MustInherit Class MovementScreenBase
         Grid_Host_Menu_Fiscal.Children.Add(Menu_Fiscal)
 
         Verificar_Necessidade_Tela_Inicio()
+        Tela_Aviso_Contingencia_Movimento.Exibir(Tela_Raiz, Tela_Em_Si)
 
         ' Registered on the list box so clicks from buttons inside any item bubble up to a single
         ' handler.

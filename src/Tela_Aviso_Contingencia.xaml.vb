@@ -8,16 +8,20 @@ Partial Public Class ContingencyWarningScreen
 
 #Region "Contrutores"
     ''' <summary>
-    ''' Only loads the XAML; the control has no behaviour of its own.
+    ''' The notice of the issuing modes not normal (Texto), closed by OK.
     ''' </summary>
-    Public Sub New()
+    Public Sub New(Texto As String)
         ' Esta chamada é exigida pelo Designer.
         InitializeComponent()
 
         ' Adicione quaisquer inicializações após a chamada inicializar-Componente().
+        Texto_Aviso.Text = Texto
 
     End Sub
 #End Region
 
+    Private Sub B_Ok_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles B_Ok.Click
+        S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(Me)
+    End Sub
 
 End Class

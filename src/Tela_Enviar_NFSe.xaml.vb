@@ -116,13 +116,36 @@ Partial Public Class Tela_Enviar_NFSe
         End If
     End Sub
 
+    ''' <summary>
+    ''' The movement whose NFS-e this screen sends as it is shown (the movement screen's NFS-e, once its data are
+    ''' saved); 0 when the screen only shows the batch sending's results.
+    ''' </summary>
+    Public Property Ordem_Movimento As Integer
+
     Private Sub Tela_Enviar_NFSe_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         ' DataContext is set again on Loaded so that a Controlador assigned after construction
         ' is picked up once the control is shown.
+        If Me.Controlador Is Nothing Then Me.Controlador = New Classe_Movimento_NFSe
         Me.DataContext = Me.Controlador
+        Lista_Erros.ItemsSource = Me.Controlador.Lista_Erros
 
         ' Foca
         Me.MoveFocus(New Input.TraversalRequest(Input.FocusNavigationDirection.Next))
+
+        If Ordem_Movimento <> 0 Then
+            Dim Ordem As Integer = Ordem_Movimento
+            Ordem_Movimento = 0
+            Enviar_NFSe_Movimento(Ordem)
+        End If
+    End Sub
+
+    ''' <summary>Makes the movement's RPS and sends it to the city; the city's answer (or refusal) is listed.</summary>
+    Private Sub Enviar_NFSe_Movimento(Ordem As Integer)
+        Titulo.Text = "Enviar NFS-e"
+        Controlador.Enviar_NFSe_Movimento(Ordem)
+        If Controlador.Lista_Erros.Count > 0 Then
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", String.Join(Environment.NewLine, Controlador.Lista_Erros), Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, B_Voltar, Nothing, "", TextAlignment.Center, False, True, False)
+        End If
     End Sub
 
     ''' <summary>
@@ -146,12 +169,20 @@ Partial Public Class Tela_Enviar_NFSe
         Me.B_Danfe_Click()
     End Sub
 
+    ''' <summary>Opens the sent note's authorised NFS-e at the city's portal.</summary>
     Private Sub B_Danfe_Click() Handles B_Danfe.Click
-
+        Try
+            If Controlador Is Nothing OrElse Controlador.Item_Selecionado Is Nothing Then Throw New InvalidOperationException("Selecione uma NFS-e.")
+            Controlador.Gerar_Danfe(Controlador.Item_Selecionado.Ordem_Movimento, "")
+        Catch ex As Exception
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, B_Danfe, Nothing, "", TextAlignment.Center, False, True, False)
+        End Try
     End Sub
 
+    ''' <summary>Opens the e-mail of the sent note's NFS-e.</summary>
     Public Sub B_Email_Click() Handles B_Email.Click
-
+        If Controlador Is Nothing OrElse Controlador.Item_Selecionado Is Nothing Then Exit Sub
+        Modulo_Animacoes.Exibir_Tela(New UC_Movimento_Enviar_Email_NFSe(_Container_Raiz, Tela_Em_Si, Controlador), Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
     End Sub
 
     ''' <summary>

@@ -107,6 +107,33 @@ Public Class Tela_Enviar_SAT
 
         Me.MoveFocus(New TraversalRequest(FocusNavigationDirection.Next))
 
+        If _Enviar_Ao_Abrir Then
+            _Enviar_Ao_Abrir = False
+            Enviar_CFe()
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' Opened by the sale's SAT button, the screen sends the sale's CF-e as it is shown; opened for the extract or the
+    ''' e-mail of the CF-e (Imprimir_Danfe, B_Email_Click called before it is shown), it sends nothing.
+    ''' </summary>
+    Private _Enviar_Ao_Abrir As Boolean = True
+
+    ''' <summary>Sends the sale's CF-e to the SAT; the device's answer (or its failure) is listed and shown.</summary>
+    Private Async Sub Enviar_CFe()
+
+        Dim Erro As String = ""
+        Try
+            Await Task.Run(Sub() Controlador.Enviar())
+        Catch ex As Exception
+            Erro = ex.Message
+        End Try
+        Lista_Erros.ItemsSource = Controlador.Erros
+        If Erro <> "" Then
+            Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", Erro, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, Me.B_Voltar, Nothing, "", TextAlignment.Center, False, True, False)
+        End If
+
     End Sub
 
 #Region "Botões"
@@ -145,6 +172,7 @@ Public Class Tela_Enviar_SAT
     ''' </summary>
     Public Sub Imprimir_Danfe()
 
+        _Enviar_Ao_Abrir = False
         Call Me.B_Danfe_Click()
 
     End Sub
@@ -191,6 +219,7 @@ Public Class Tela_Enviar_SAT
 
     Public Sub B_Email_Click() Handles B_Email.Click
 
+        _Enviar_Ao_Abrir = False
         Dim Email_Permissao_Venda As New Classe_Movimento_SAT_Permissoes_Email
 
         ' Permission is checked before any fiscal document lookup.

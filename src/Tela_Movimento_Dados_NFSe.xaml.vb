@@ -9,6 +9,9 @@ Public Class Tela_Movimento_Dados_NFSe
 
     Public ReadOnly Property Controlador_Movimento As Classe_Movimento
 
+    ''' <summary>The data were saved (the movement screen then sends its NFS-e).</summary>
+    Public Event Gravou()
+
     Private ReadOnly _Retorno_Foco As UIElement
 
     Public Sub New(Controlador_Movimento As Classe_Movimento, Retorno_Foco As UIElement)
@@ -61,6 +64,7 @@ Public Class Tela_Movimento_Dados_NFSe
         Try
             Controlador_Movimento.Controlador_Dados_NFSe.Gravar_Linha()
             Fechar()
+            RaiseEvent Gravou()
         Catch ex As Exception
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message)
         End Try

@@ -224,6 +224,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
         Listbox_Documentos_Fiscais.AddHandler(Button.ClickEvent, New RoutedEventHandler(AddressOf Listbox_Documentos_Fiscais_Selecionou_Modelo))
 
         Verificar_Necessidade_Tela_Inicio()
+        Tela_Aviso_Contingencia_Movimento.Exibir(Tela_Raiz, Tela_Em_Si)
     End Sub
 #End Region
 

@@ -106,10 +106,20 @@ Public Class Tela_NFe_Carta_Correcao
     End Sub
 
     Public Async Sub Enviar_Dados()
-        ' The send runs on a worker thread so the screen stays responsive. The button is
-        ' re-enabled only after it finishes without throwing.
-        Await Task.Run(Sub() Controlador.Enviar_Carta_Correcao_NFe())
-        Dispatcher.Invoke(Sub() B_Enviar_Carta.IsEnabled = True)
+        ' The send runs on a worker thread so the screen stays responsive. A correction under 15
+        ' characters, or the SEFAZ's refusal, is shown as the cancellation screen shows its errors.
+        Try
+            Await Task.Run(Sub() Controlador.Enviar_Carta_Correcao_NFe())
+            Grava_Log("Carta de correção da NFe Chave '" & Controlador.Linha.Chave_NFe & "' enviada", S9_Utilitarios_Dados.Funcoes_Util_Dados.Tipo_Log.Saida_Item)
+        Catch ex As Exception
+            Dim Controle_Foco_Erro As Control = Nothing
+            If TypeOf ex Is S9_Excecao.Excecoes.Validacao.Campo_Incorreto OrElse TypeOf ex Is S9_Excecao.Excecoes.Validacao.Tamanho_String_Maior_Que_Permitido Then
+                Controle_Foco_Erro = Correcao
+                Correcao.Mensagem_Erro = ex.Message
+            End If
+            Exibir_Dialogo("Atenção", ex.Message, Controle_Foco_Erro)
+        End Try
+        B_Enviar_Carta.IsEnabled = True
     End Sub
 
     Private Sub B_Voltar_Click(sender As Object, e As RoutedEventArgs) Handles B_Voltar.Click

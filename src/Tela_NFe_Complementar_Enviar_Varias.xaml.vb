@@ -136,7 +136,9 @@ Public Class Tela_NFe_Complementar_Enviar_Varias
             End If
 
             _UC_Enviar_NFe.Controlador = Controlador
-            Modulo_Animacoes.Exibir_Tela(_UC_Enviar_NFe, Tela_Raiz, Tela_em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
+            ' The send screen shows the sending (or export) of the selected notes, which starts as it is shown.
+            _UC_Enviar_NFe.B_Enviar_Nota.Visibility = Visibility.Collapsed
+            Modulo_Animacoes.Exibir_Tela(_UC_Enviar_NFe, Tela_Raiz, Tela_em_Si, True, 300, 0, True, Sub() Exportar_E_Enviar(Somente_Exportar), Nothing, True, Nothing)
 
         Catch ex As Exception
             Exibir_Dialogo("Atenção", ex.Message)

@@ -249,12 +249,38 @@ Public Class Tela_NFe_Enviar_Varias
             ' The controller is handed over only after the confirmation above.
             _UC_Enviar_NFe.Controlador = Controlador
 
-            S9_Funcoes.Modulo_Animacoes.Exibir_Tela(_UC_Enviar_NFe, Tela_Raiz, Tela_em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
+            ' The export writes the notes' XML into the folder the user chooses.
+            Dim Pasta As String = Nothing
+            If Somente_Exportar AndAlso Not Controlador.Item_Selecionado.Marcada_Visualizacao Then
+                Using Dialogo_Pasta As New System.Windows.Forms.FolderBrowserDialog With {.Description = "Pasta onde gravar o XML das NF-e"}
+                    If Dialogo_Pasta.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
+                    Pasta = Dialogo_Pasta.SelectedPath
+                End Using
+            End If
+
+            ' The send screen shows the sending of the selected notes, which starts as it is shown.
+            _UC_Enviar_NFe.B_Enviar_Nota.Visibility = Windows.Visibility.Collapsed
+            S9_Funcoes.Modulo_Animacoes.Exibir_Tela(_UC_Enviar_NFe, Tela_Raiz, Tela_em_Si, True, 300, 0, True, Sub() Enviar_Selecionadas(Somente_Exportar, Pasta), Nothing, True, Nothing)
 
         Catch ex As Exception
             Exibir_Dialogo("Atenção", ex.Message, B_Enviar)
         End Try
 
+    End Sub
+
+    ''' <summary>
+    ''' Sends (or exports to Pasta) the selected notes on the send screen; a note marked for preview shows its DANFE
+    ''' instead. Once sent, the printing of the authorised notes' DANFE is offered.
+    ''' </summary>
+    Private Async Sub Enviar_Selecionadas(Somente_Exportar As Boolean, Pasta As String)
+        If Controlador.Item_Selecionado IsNot Nothing AndAlso Controlador.Item_Selecionado.Marcada_Visualizacao Then
+            Controlador.Item_Selecionado.Marcada_Visualizacao = False
+            _UC_Enviar_NFe.Imprimir_Danfe()
+            Exit Sub
+        End If
+        Await Controlador.Enviar_NFe_Selecionadas(Somente_Exportar, Pasta)
+        Gravar_Log_V2(If(Somente_Exportar, "Exportou", "Enviou") & " NF-e de sequência " & String.Join(", ", Controlador.Lista_Selecionada.Select(Function(N) N.Sequencia)))
+        If Not Somente_Exportar AndAlso Controlador.Lista_Selecionada.Any(Function(N) N.Situacao = "A") Then Exibir_Dialogo_Imprimir_Notas_Autorizadas()
     End Sub
 
 #Region " Dialogo Imprimir "

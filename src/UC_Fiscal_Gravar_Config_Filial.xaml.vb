@@ -69,7 +69,18 @@ Public Class UC_Fiscal_Gravar_Config_Filial
 
 	Private Async Sub B_Ok_ClickAsync()
 
-		Await _Controlador.Gravar_Parâmetros
+		Try
+			Await _Controlador.Gravar_Parâmetros
+		Catch ex As Exception
+			' A missing branch, or a failed save, is shown and the event is not raised.
+			Dim Foco As UIElement = B_Ok
+			If TypeOf ex Is S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco Then
+				Foco = Codigo_Filial
+				Codigo_Filial.Mensagem_Erro = ex.Message
+			End If
+			S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", S9_Funcoes.Tamanhos_Dialogo_Modal.Medio, Nothing, Foco, Nothing, "", TextAlignment.Center, False, True, False)
+			Exit Sub
+		End Try
 
 		' Raised only after the save finishes. If Gravar_Parâmetros throws, this event is never
 		' raised.

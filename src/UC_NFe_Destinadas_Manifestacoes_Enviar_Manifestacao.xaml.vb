@@ -59,9 +59,20 @@ Public Class UC_NFe_Destinadas_Manifestacoes_Enviar_Manifestacao
         'Verificar em caso de alguma retorno do gerador de XML ser diferente de vazio
         If XML_e <> "" Then
 
+            Dialogo.Exibir(Tela_Raiz:=Me.Tela_Raiz, Tela_Conteudo:=Tela_Em_Si, Titulo:="Atenção", Mensagem:=XML_e, Textos_Botoes:=Nothing, Funcoes_Botoes:=Nothing,
+                           Enter_Padrao:=Nothing, Tamanho:=Tamanhos_Dialogo_Modal.Media_Pequeno_Alt, Icones_Botoes:=Nothing, Elemento_Foco_Ao_Fechar:=B_Enviar_Manifestacao)
             Exit Sub
 
         End If
+
+        ' Sends the event to the SEFAZ and shows its answer (or why it was not reached).
+        B_Enviar_Manifestacao.IsEnabled = False
+        Dim Resposta As String = Await _Tela_Pai.Controlador.Enviar_Manifestacao()
+        B_Enviar_Manifestacao.IsEnabled = True
+        Gravar_Log("Enviou a manifestação da NF-e de chave " & _Tela_Pai.Controlador.Linha.Chave_NFe & ": " & Resposta)
+
+        Dialogo.Exibir(Tela_Raiz:=Me.Tela_Raiz, Tela_Conteudo:=Tela_Em_Si, Titulo:="Atenção", Mensagem:=Resposta, Textos_Botoes:=Nothing, Funcoes_Botoes:=Nothing,
+                       Enter_Padrao:=Nothing, Tamanho:=Tamanhos_Dialogo_Modal.Media_Pequeno_Alt, Icones_Botoes:=Nothing, Elemento_Foco_Ao_Fechar:=B_Voltar)
 
     End Sub
 

@@ -29,6 +29,9 @@ Public Class Contingencia_Testes
         Assert.Equal(CInt(NFe_Tipo_Emissao.Normal), Filial.NFe_Tipo_Emissao)
         Classe_NFe_Contingencia.Aplicar(Filial, New NFe_Contingencia With {.Modelo = "55", .Tipo_Contingencia = CStr(CInt(NFe_Tipo_Emissao.SVC_AN))})
         Assert.Equal(CInt(NFe_Tipo_Emissao.SVC_AN), Filial.NFe_Tipo_Emissao)
+        ' The movement screens warn of the modes that are not normal.
+        Assert.Equal("NF-e em contingência SVC-AN (Sefaz Virtual Nacional)", Classe_NFe_Contingencia.Aviso_Contingencia(Filial.NFe_Tipo_Emissao, NFe_Tipo_Emissao.Normal))
+        Assert.Equal("", Classe_NFe_Contingencia.Aviso_Contingencia(NFe_Tipo_Emissao.Normal, NFe_Tipo_Emissao.Normal))
     End Sub
 
 End Class

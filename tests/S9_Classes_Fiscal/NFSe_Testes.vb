@@ -1,3 +1,4 @@
+Imports System.Xml.Linq
 Imports S9_Classe_Dados
 Imports S9_Classes
 Imports Xunit
@@ -14,6 +15,22 @@ Public Class NFSe_Testes
         Assert.Equal("RPS 7: A NFS-e já está autorizada.", NFSe.Lista_Erros(0))
         Assert.StartsWith("RPS 8: ", NFSe.Lista_Erros(1))
         Assert.Equal("", NFSe.Mensagem)
+    End Sub
+
+    <Fact>
+    Public Sub RPS_E_Montado_Dos_Servicos_Do_Movimento()
+        Dim Nota As New View_Movimento_Resumo_NFSe With {.Numero_RPS = 15, .Data_Emissao = New Date(2024, 6, 3)}
+        Dim Dados As New Movimento_Dados_NFSe With {.Item_Lista_Servico = "14.01", .Codigo_Tributacao_Municipio = "1401", .Aliquota_ISS = 5D, .ISS_Retido = False}
+        Dim Servicos = {New View_Movimento_Prod_Serv With {.Nome = "Conserto", .Quantidade = 1, .Preco_Unitario = 150D},
+                        New View_Movimento_Prod_Serv With {.Nome = "Revisão", .Quantidade = 2, .Preco_Unitario = 30D, .Desconto_Valor = 10D}}
+        Dim XML = Classe_Movimento_NFSe.Montar_XML_RPS(Nota, Dados, Servicos, New Cli_For With {.Nome = "Cliente", .CPF = "529.982.247-25"}, "12.345.678/0001-95", "3550308")
+        Dim N As XNamespace = Classe_Movimento_NFSe.Namespace_ABRASF
+        Dim Valor = Function(Nome As String) XML.Descendants(N + Nome).First().Value
+        Assert.Equal({"15", "2024-06-03", "200.00", "10.00", "0.0500", "2", "14.01", "Conserto; Revisão", "3550308", "12345678000195", "52998224725"},
+                     {Valor("Numero"), Valor("DataEmissao"), Valor("ValorServicos"), Valor("ValorIss"), Valor("Aliquota"), Valor("IssRetido"), Valor("ItemListaServico"),
+                      Valor("Discriminacao"), Valor("CodigoMunicipio"), XML.Descendants(N + "Prestador").Descendants(N + "Cnpj").First().Value, Valor("Cpf")})
+        Assert.Equal(200D, Nota.Valor_Servicos)
+        Assert.Throws(Of InvalidOperationException)(Function() Classe_Movimento_NFSe.Montar_XML_RPS(Nota, New Movimento_Dados_NFSe, Servicos, Nothing, "", ""))
     End Sub
 
 End Class

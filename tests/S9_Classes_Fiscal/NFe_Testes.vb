@@ -69,6 +69,71 @@ Public Class NFe_Testes
     End Sub
 
     <Fact>
+    Public Sub XML_Da_Nota_Leva_NCM_Unidade_Impostos_Dos_Itens_E_Seus_Totais()
+        Dim Nota As New View_Movimento_Resumo_NFe With {.Modelo = "55", .Serie = "1", .Numero = 13, .Tipo_Movimento = "S", .Data_Emissao = New Date(2024, 5, 2)}
+        Dim Item As New View_Movimento_Prod_Serv With {.Codigo = "A1", .Quantidade = 2, .Preco_Unitario = 50D, .Codigo_CFOP_Prod_NF = "5102", .Origem_Mercadoria = 0,
+                                                       .ICMS_CST_CSOSN = "00", .ICMS_Normal_Base = 100D, .ICMS_Normal_Percentual = 18D, .ICMS_Normal_Valor = 18D, .IPI_CST = "50"}
+        Dim Sem_Imposto As New View_Movimento_Prod_Serv With {.Codigo = "B2", .Quantidade = 1, .Preco_Unitario = 10D, .ICMS_CST_CSOSN = "40"}
+        ' The PIS/COFINS CST the item lacks and the rates come from its tax class.
+        Dim Classe As New View_Classe_Imposto_Operacao With {.PIS_COFINS_CST = "01", .PIS_Percentual_Norm = 1.65D, .COFINS_Percentual_Norm = 7.6D, .IPI_Percentual = 10D}
+        Dim XML = Montar_XML_NFe(Nota, "SP", "12345678000195", "Loja", "", Nothing, {Item, Sem_Imposto}, "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, False,
+                                 Function(I) If(I Is Item, New Dados_Fiscais_Item With {.NCM = "61091000", .Unidade = "PC", .Classe_Imposto = Classe}, Nothing))
+        Dim N As XNamespace = Namespace_NFe
+        Dim Det = XML.Descendants(N + "det").First()
+        Assert.Equal({"61091000", "PC"}, {Det.Descendants(N + "NCM").First().Value, Det.Descendants(N + "uCom").First().Value})
+        Dim ICMS = Det.Descendants(N + "ICMS00").First()
+        Assert.Equal({"00", "100.00", "18.00", "18.00"}, {"CST", "vBC", "pICMS", "vICMS"}.Select(Function(C) ICMS.Element(N + C).Value))
+        Assert.Equal("10.00", Det.Descendants(N + "IPITrib").Elements(N + "vIPI").First().Value)
+        Assert.Equal("1.65", Det.Descendants(N + "PISAliq").Elements(N + "vPIS").First().Value)
+        Assert.Equal("7.60", Det.Descendants(N + "COFINSAliq").Elements(N + "vCOFINS").First().Value)
+        Assert.Equal("40", XML.Descendants(N + "det").Last().Descendants(N + "ICMS40").Elements(N + "CST").First().Value)
+        Dim Total = XML.Descendants(N + "ICMSTot").First()
+        Assert.Equal({"100.00", "18.00", "10.00", "1.65", "7.60", "120.00"}, {"vBC", "vICMS", "vIPI", "vPIS", "vCOFINS", "vNF"}.Select(Function(C) Total.Element(N + C).Value))
+    End Sub
+
+    <Fact>
+    Public Sub Nota_Complementar_Refere_A_Nota_De_Origem()
+        Dim Nota As New View_Movimento_Resumo_NFe With {.Modelo = "55", .Serie = "1", .Numero = 14, .Tipo_Movimento = "S", .Data_Emissao = New Date(2024, 5, 2)}
+        Dim Origem As String = "35240512345678000195550010000000121000000017"
+        Dim XML = Montar_XML_NFe(Nota, "SP", "12345678000195", "Loja", "", Nothing, {New View_Movimento_Prod_Serv With {.Codigo = "A1", .Quantidade = 1, .Preco_Unitario = 5D}},
+                                 "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, False, Nothing, Classe_Movimento_NFe_Complementar.Finalidade_Complementar, Origem)
+        Dim N As XNamespace = Namespace_NFe
+        Dim Ide = XML.Descendants(N + "ide").First()
+        Assert.Equal("2", Ide.Element(N + "finNFe").Value)
+        Assert.Equal(Origem, Ide.Elements().Last().Element(N + "refNFe").Value)
+    End Sub
+
+    <Fact>
+    Public Sub Nota_E_Assinada_Com_O_Certificado()
+        Dim Nota As New View_Movimento_Resumo_NFe With {.Modelo = "55", .Serie = "1", .Numero = 16, .Tipo_Movimento = "S", .Data_Emissao = New Date(2024, 5, 2)}
+        Dim XML = Montar_XML_NFe(Nota, "SP", "12345678000195", "Loja", "", Nothing, {New View_Movimento_Prod_Serv With {.Codigo = "A1", .Quantidade = 1, .Preco_Unitario = 5D}},
+                                 "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, False)
+        ' A self-signed test certificate with its private key (password "teste").
+        Dim Certificado As New Security.Cryptography.X509Certificates.X509Certificate2(Convert.FromBase64String(
+                                   "MIIGAQIBAzCCBccGCSqGSIb3DQEHAaCCBbgEggW0MIIFsDCCAq8GCSqGSIb3DQEHBqCCAqAwggKcAgEAMIIClQYJKoZIhvcNAQcBMBwGCiqGSIb3DQEMAQMwDgQIKr3qlgND1Q4CAggA" &
+                                   "gIICaOmFdai4FOD+AYqwPw0w9IcIgZM7ymL/X5Ai9ZavIhU/0xq1KO46TGqf/hVmR/QyjdSPEJFAucQtK5m9+fFkmJJnls0UntSsjm+IuN5BC0sGQn6PLjNrssW3gPdQnn0HA9J4p6va" &
+                                   "mFVugtQVETVZDBLHGTarGYxILzJjdkOsb0BeipHr+ouNsjLJ66iI15V0Rpk1b4odFryVZDGzBrvzD/8BFQ2RxOzIkSM9JhTUR1truuNBL6/qohe3ItLaRbKuUlmz4NgHEmlTJ2Ptlck3" &
+                                   "/esT8rkXl1xWf006ii/u5z6zaPaSuZCDQjEBlsD01FGwcIn7TfqRwxhTVeKJNvS9i2tNBXLcTKYVMlk4ON3ocla7hTPEWR58Q5t16Q38FXnMaT5kIE7J9lZlrkc/T551KPg4RUYQVgcq" &
+                                   "fplW5qlSK7AonbMBiuX32LSUDbdNoUHbDADQxstDLPlPkFdl57M2CuoaSBpFsPs1tcQg0M/T5i9eJi1SXJFSQt/BJeRy1YwXTL7vGgOBdJBiT/BVhrzMGFHqHlg8c0eS3ru0JvoMfoQN" &
+                                   "gBKIhpv59L4zEFbbj3l+QdlHjCBrppNqdKyJwLacWHq3nKgF2mrzj0d89ll0BSqts/7drvst0KjsTKlPxVTXz1bnI/UVJ3uAo1ngUM5ErkK6hK1GuWoc9KAB8c/IYxse3BKhOJ3w3buq" &
+                                   "/okUngBwsEbtMDkgM4JlNqxefRsiWWR7rUqY6RxQcL176bZv63XdVJ9Cw512Sy9cbTunc+go2j//VxyPn/JjyDQUpvYkZee0L7T5R6KdctfrRtMKOAES3hdGqWOW77AwggL5BgkqhkiG" &
+                                   "9w0BBwGgggLqBIIC5jCCAuIwggLeBgsqhkiG9w0BDAoBAqCCAqYwggKiMBwGCiqGSIb3DQEMAQMwDgQIL2LbCSHMwDoCAggABIICgKUQPhU0r7sj+Tqh0KXNZ04UvFl2dUwdxfJgdcpC" &
+                                   "eSZg+Cg6bwDR7XQoiB5rZVeh6Vuwmw+7KHeDSLoYjwhMHOIB1/+kkdwwk/qWFqcatC7xs/cW+Z43tXRmUBeh+uljRKtVGJIZB9xuSdnpZbw1iSLDYh9nTKLwulDX5mCXdZrPHOo3ocRh" &
+                                   "bNOpsBmHjvJ/y/K1mqmzc0xsB4STTNxvQ8k79Lxc9nIEQ6SqG/jNGnw9zsb/WG6A39m5HfkNrJuhLqBnylnkqaVWk1KfhWrS/X6izFXe1R1Z2YowBOR5IYV7B65o07ak//BxflSxZiar" &
+                                   "Rbh567TX1CjUdBgHzf346ONqpCP6ttRJ7aB3Gvys/NnEGe33CeKycKktQMkaZ7ivazAy4YY2OwIhkverqprgkmcUsfNSEcOPDDdSqAt5cdOTXXKbTNmNZPmIAMVaPinO5Q5tRDX7LBUD" &
+                                   "aXXbG8DKBCExlyz34cAxRGpYo71j4rqmu55iGY/fkjzIELOQvcWFTi/8l2lA+u4u4oNw8lRD7BXL9ln/RXdRAemwDEVxNmgr+GzHLEY18dRXDwXdzz7d8xtmS2CM7Rdbi02LU35NCL3w" &
+                                   "NlDb7mmNKY4UloxRGw9rVtZng58Nwze65J9s2t0xH2+6Njw+lFb04C4GjfLUsJleJzkhTDklgWlq4NtaiTwqjqy7RiA52yI/Q1iIw2nPE47ecMxxm41rMqbeum4GkyPMT+DeeQWkjyeN" &
+                                   "Y7mu/tK+v9L5qlNmwfD+aq17kKTwGdbr4/VsSw9pvawfBstJuIWEqI1fvRl1DTE8oivLyVeBJ/LyldbC1o4tZEBK8JMXDegkFg+13aFKsslzi3cXAw0xJTAjBgkqhkiG9w0BCRUxFgQU" &
+                                   "09SEXy5ci0R33DOcHrG443gxth4wMTAhMAkGBSsOAwIaBQAEFFgywtjrYaJHBwmsni3gAR+UeylZBAgqeeB50kTtIQICCAA="), "teste")
+        Dim Assinada As New Xml.XmlDocument With {.PreserveWhitespace = True}
+        Assinada.LoadXml(Assinar_XML(XML, Certificado).ToString(SaveOptions.DisableFormatting))
+        Dim Assinatura As New Security.Cryptography.Xml.SignedXml(Assinada)
+        Assinatura.LoadXml(DirectCast(Assinada.GetElementsByTagName("Signature", "http://www.w3.org/2000/09/xmldsig#")(0), Xml.XmlElement))
+        Assert.Equal("#NFe" & Nota.Chave_Acesso, DirectCast(Assinatura.SignedInfo.References(0), Security.Cryptography.Xml.Reference).Uri)
+        Assert.True(Assinatura.CheckSignature(Certificado, True))
+    End Sub
+
+    <Fact>
     Public Sub Resposta_Da_Consulta_E_Hora_De_Saida()
         Dim Resposta = Retorno_Consulta_Situacao.Ler("<retConsSitNFe xmlns=""http://www.portalfiscal.inf.br/nfe""><cStat>100</cStat><xMotivo>Autorizado o uso da NF-e</xMotivo>" &
                                                      "<protNFe><infProt><nProt>135240000000001</nProt></infProt></protNFe></retConsSitNFe>")
@@ -110,12 +175,20 @@ Public Class NFe_Testes
         Dim Pasta = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
         IO.Directory.CreateDirectory(Pasta)
         Try
+            Dim Autorizada = "<NFe xmlns=""http://www.portalfiscal.inf.br/nfe""><infNFe Id=""NFe444""><ide><tpAmb>2</tpAmb></ide></infNFe></NFe>"
             Dim Notas = {New View_Movimento_Resumo_NFe With {.Chave_Acesso = "111", .Situacao = "A", .XML_NFe = "<nfeProc/>"},
+                         New View_Movimento_Resumo_NFe With {.Chave_Acesso = "444", .Situacao = "A", .XML_NFe = Autorizada, .Protocolo_Autorizacao = "135240000000009"},
                          New View_Movimento_Resumo_NFe With {.Chave_Acesso = "222", .Situacao = "C", .XML_NFe = "<nfeProc/>", .XML_Cancelamento = "<procEventoNFe/>"},
                          New View_Movimento_Resumo_NFe With {.Chave_Acesso = "333", .Situacao = "A"}}
-            Assert.Equal(3, Classe_Movimento_NFe_Exportar_XML.Exportar(Notas, Pasta))
+            Assert.Equal(4, Classe_Movimento_NFe_Exportar_XML.Exportar(Notas, Pasta))
             Assert.True(IO.File.Exists(IO.Path.Combine(Pasta, "222-procEventoNFe.xml")))
             Assert.Equal("<nfeProc/>", IO.File.ReadAllText(IO.Path.Combine(Pasta, "111-procNFe.xml")))
+            ' An authorised note goes out with its protocol.
+            Dim Proc = XDocument.Load(IO.Path.Combine(Pasta, "444-procNFe.xml"))
+            Dim N As XNamespace = Namespace_NFe
+            Assert.Equal(N + "nfeProc", Proc.Root.Name)
+            Assert.NotNull(Proc.Root.Element(N + "NFe"))
+            Assert.Equal({"444", "135240000000009", "100"}, {"chNFe", "nProt", "cStat"}.Select(Function(C) Proc.Root.Element(N + "protNFe").Descendants(N + C).First().Value))
         Finally
             IO.Directory.Delete(Pasta, True)
         End Try

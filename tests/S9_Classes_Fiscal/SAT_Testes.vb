@@ -1,3 +1,4 @@
+Imports System.Xml.Linq
 Imports S9_Classe_Dados
 Imports S9_Classes
 Imports S9_Excecao.Excecoes.Validacao
@@ -27,6 +28,25 @@ Public Class SAT_Testes
         Assert.Empty(SAT.Erros)
         SAT.Retorno_SAT = New Classe_Movimento_SAT.Retorno With {.Codigo = "07001", .Mensagem = "Código de ativação inválido", .houveErro = True}
         Assert.Equal({"07001 - Código de ativação inválido"}, SAT.Erros)
+    End Sub
+
+    <Fact>
+    Public Sub CFe_E_Montado_Da_Venda()
+        Dim Venda As New Movimento With {.Preco_Final_Somado = 25D, .NFCE_Cupom_Documento_Cliente = "529.982.247-25"}
+        Dim Itens = {New View_Movimento_Prod_Serv With {.Codigo = "A1", .Nome = "Caneta", .Quantidade = 2, .Preco_Unitario = 10D, .Desconto_Valor = 1D,
+                                                         .Codigo_CFOP_Prod_NF = "5102", .ICMS_CST_CSOSN = "00", .ICMS_Normal_Percentual = 18D},
+                     New View_Movimento_Prod_Serv With {.Codigo = "B2", .Nome = "Borracha", .Quantidade = 1, .Preco_Unitario = 6D, .CFOP_NF = "5405", .ICMS_CST_CSOSN = "60"}}
+        Dim Classe As New View_Classe_Imposto_Operacao With {.PIS_COFINS_CST = "01", .PIS_Percentual_Norm = 1.65D, .COFINS_Percentual_Norm = 7.6D}
+        Dim XML = XDocument.Parse(Classe_Movimento_SAT.Montar_XML_CFe(Venda, Itens, Function(I) New Classe_Movimento_NFe.Dados_Fiscais_Item With {.NCM = "96081000", .Classe_Imposto = Classe},
+                                                                       "11.222.333/0001-81", "ASSINATURA", "7", "12.345.678/0001-95", "123.456", {New KeyValuePair(Of String, Decimal)("01", 25D)}))
+        Assert.Equal({"11222333000181", "ASSINATURA", "007"}, XML.Root.Element("infCFe").Element("ide").Elements().Select(Function(E) E.Value))
+        Assert.Equal("52998224725", XML.Descendants("dest").Elements("CPF").First().Value)
+        Dim Primeiro = XML.Descendants("det").First()
+        Assert.Equal({"A1", "96081000", "5102", "2.0000", "1.00"}, {"cProd", "NCM", "CFOP", "qCom", "vDesc"}.Select(Function(C) Primeiro.Descendants(C).First().Value))
+        Assert.Equal("18.00", Primeiro.Descendants("ICMS00").Elements("pICMS").First().Value)
+        Assert.Equal({"19.00", "0.0165"}, {"vBC", "pPIS"}.Select(Function(C) Primeiro.Descendants("PISAliq").Elements(C).First().Value))
+        Assert.Equal({"5405", "60"}, {XML.Descendants("det").Last().Descendants("CFOP").First().Value, XML.Descendants("det").Last().Descendants("ICMS40").Elements("CST").First().Value})
+        Assert.Equal({"01", "25.00"}, XML.Descendants("MP").Elements().Select(Function(E) E.Value))
     End Sub
 
     <Fact>

@@ -72,6 +72,28 @@ Public Class Classe_Classe_Imposto_Operacao
         End Set
     End Property
 
+#Region "Listas das situações"
+    ''' <summary>The choices of a list of tax situations on the tax pages (its items, Fornecedor_de_Dados).</summary>
+    Public Class Fonte_Combo(Of T)
+        Public Sub New(Itens As IEnumerable(Of T))
+            Fornecedor_de_Dados = Itens.ToList()
+        End Sub
+
+        Public ReadOnly Property Fornecedor_de_Dados As List(Of T)
+    End Class
+
+    ''' <summary>The ICMS page's CST list: the situations of the normal regime (Combos_Classe_Imposto_ICMS_CST's codes).</summary>
+    Public ReadOnly Property Controlador_Combo_View_CST_ICMS As New Fonte_Combo(Of Fonte_Dados_ICMS)(
+        Classe_Fonte_Dados_Basica(Of Fonte_Dados_ICMS).Instancia.Lista.Where(Function(F) New Combos_Classe_Imposto_ICMS_CST().Itens().Any(Function(C) C.Codigo = F.Codigo)))
+
+    ''' <summary>The ICMS page's CSOSN list: the situations of the Simples Nacional (Combos_Classe_Imposto_ICMS_CSOSN's codes).</summary>
+    Public ReadOnly Property Controlador_Combo_View_Classe_Imposto_CSOSN As New Fonte_Combo(Of Fonte_Dados_ICMS)(
+        Classe_Fonte_Dados_Basica(Of Fonte_Dados_ICMS).Instancia.Lista.Where(Function(F) New Combos_Classe_Imposto_ICMS_CSOSN().Itens().Any(Function(C) C.Codigo = F.Codigo)))
+
+    ''' <summary>The PIS/COFINS pages' CST list (of products and of services).</summary>
+    Public ReadOnly Property Controlador_Combo_View_CST_PIS_COFINS As New Fonte_Combo(Of Fonte_Dados_PIS_COFINS)(Classe_Fonte_Dados_Basica(Of Fonte_Dados_PIS_COFINS).Instancia.Lista)
+#End Region
+
 #Region "Detalhes"
     ''' <summary>The operation of the row (Ordem_Operacao), among the operations of the direction.</summary>
     Public ReadOnly Property Detalhe_Operacao As Detalhes_Sub_Tabela(Of Operacoes)

@@ -1,9 +1,11 @@
+Imports System.Xml.Linq
 Imports S9_Ambiente
 Imports S9_Classe_Dados
 
 ''' <summary>
 ''' The NFS-e (service invoices) of the movements (table View_Movimento_Resumo_NFSe): the search of the notes of a
-''' period and customer, the notes selected on the screen, the query of the city's answer to the RPS sent
+''' period and customer, the notes selected on the screen, the RPS of a movement made from its services and sent to
+''' the city (Gerar_RPS_Movimento, Enviar_NFSe_Movimento), the query of the city's answer to the RPS sent
 ''' (Servico_NFSe_Prefeitura; the number and verification code written once authorised) and the opening of an authorised
 ''' NFS-e at the city's portal.
 ''' </summary>
@@ -111,7 +113,7 @@ Public Class Classe_Movimento_NFSe
         Mensagem = ""
     End Sub
 
-    ''' <summary>Sends to the city the RPS of the selected notes not yet authorised; the failures go to Lista_Erros.</summary>
+    ''' <summary>Sends to the city the RPS (made again from its movement) of the selected notes not yet authorised; the failures go to Lista_Erros.</summary>
     Public Sub Enviar_NFSe_Selecionadas()
         Lista_Erros.Clear()
         Dim Filial = Ambiente.Filial_Atual.Instancia
@@ -119,7 +121,7 @@ Public Class Classe_Movimento_NFSe
             Mensagem = "Enviando o RPS " & Nota.Numero_RPS
             Try
                 If Nota.Situacao = "A" Then Throw New InvalidOperationException("A NFS-e já está autorizada.")
-                Call New Servico_NFSe_Prefeitura().Enviar_Lote_RPS(Nota.Numero_RPS, If(Filial Is Nothing, "", CStr(Filial.CNPJ)))
+                Enviar_RPS(Gerar_RPS_Movimento(Nota.Ordem_Movimento), Nota)
             Catch ex As Exception
                 Lista_Erros.Add("RPS " & Nota.Numero_RPS & ": " & ex.Message)
             End Try
@@ -149,5 +151,136 @@ Public Class Classe_Movimento_NFSe
         If String.IsNullOrEmpty(Linha.Link) Then Throw New InvalidOperationException("A prefeitura não informou o endereço da NFS-e.")
         Process.Start(Linha.Link)
     End Sub
+
+#Region "RPS"
+    Public Const Namespace_ABRASF As String = "http://www.abrasf.org.br/nfse.xsd"
+
+    ''' <summary>
+    ''' The batch (EnviarLoteRpsEnvio, ABRASF layout) with the RPS of a movement's services: the RPS number, issue date
+    ''' and competence, the services' value (each service's total with discount) with the ISS rate, value and retention
+    ''' of the movement's NFS-e data, its service list item, city taxation code and description (else the services'
+    ''' names), the city of the service, the provider's CNPJ and the taker (CPF or CNPJ and name).
+    ''' </summary>
+    Public Shared Function Montar_XML_RPS(Nota As View_Movimento_Resumo_NFSe, Dados As Movimento_Dados_NFSe, Servicos As IEnumerable(Of View_Movimento_Prod_Serv),
+                                          Tomador As Cli_For, CNPJ_Prestador As String, Codigo_Municipio As String) As XDocument
+        Dim N As XNamespace = Namespace_ABRASF
+        Dim Cultura = Globalization.CultureInfo.InvariantCulture
+        Dim Texto2 = Function(V As Decimal) Math.Round(V, 2, MidpointRounding.AwayFromZero).ToString("0.00", Cultura)
+        Dim Digitos = Function(Texto As String) JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(If(Texto, ""))
+        Dim Lista = Servicos.ToList()
+        If Lista.Count = 0 Then Throw New InvalidOperationException("O movimento não tem serviços para o RPS.")
+        If Dados Is Nothing OrElse String.IsNullOrWhiteSpace(Dados.Item_Lista_Servico) Then Throw New InvalidOperationException("Informe os dados da NFS-e do movimento (item da lista de serviços).")
+        Dim Valor As Decimal = Lista.Sum(Function(S) Math.Round(S.Quantidade * S.Preco_Unitario, 2, MidpointRounding.AwayFromZero) - S.Desconto_Valor)
+        Nota.Valor_Servicos = Valor
+        Dim Emissao As Date = If(Nota.Data_Emissao, Date.Now)
+        Dim Discriminacao As String = If(String.IsNullOrWhiteSpace(Dados.Discriminacao), String.Join("; ", Lista.Select(Function(S) S.Nome)), Dados.Discriminacao)
+        Dim Documento_Tomador As String = If(Tomador Is Nothing, "", If(Digitos(Tomador.CNPJ) <> "", Digitos(Tomador.CNPJ), Digitos(Tomador.CPF)))
+        Dim Tomador_XML As New XElement(N + "Tomador")
+        If Documento_Tomador <> "" Then
+            Tomador_XML.Add(New XElement(N + "IdentificacaoTomador", New XElement(N + "CpfCnpj", New XElement(N + If(Documento_Tomador.Length = 14, "Cnpj", "Cpf"), Documento_Tomador))))
+        End If
+        If Tomador IsNot Nothing Then Tomador_XML.Add(New XElement(N + "RazaoSocial", Tomador.Nome))
+        Dim Declaracao As New XElement(N + "InfDeclaracaoPrestacaoServico", New XAttribute("Id", "R" & Nota.Numero_RPS),
+            New XElement(N + "Rps",
+                New XElement(N + "IdentificacaoRps", New XElement(N + "Numero", Nota.Numero_RPS), New XElement(N + "Serie", "1"), New XElement(N + "Tipo", "1")),
+                New XElement(N + "DataEmissao", Emissao.ToString("yyyy-MM-dd")),
+                New XElement(N + "Status", "1")),
+            New XElement(N + "Competencia", Emissao.ToString("yyyy-MM-dd")),
+            New XElement(N + "Servico",
+                New XElement(N + "Valores", New XElement(N + "ValorServicos", Texto2(Valor)),
+                             New XElement(N + "ValorIss", Texto2(Valor * Dados.Aliquota_ISS / 100D)),
+                             New XElement(N + "Aliquota", (Dados.Aliquota_ISS / 100D).ToString("0.0000", Cultura))),
+                New XElement(N + "IssRetido", If(Dados.ISS_Retido, "1", "2")),
+                New XElement(N + "ItemListaServico", Dados.Item_Lista_Servico),
+                New XElement(N + "CodigoTributacaoMunicipio", If(Dados.Codigo_Tributacao_Municipio, "")),
+                New XElement(N + "Discriminacao", Discriminacao),
+                New XElement(N + "CodigoMunicipio", If(Codigo_Municipio, "")),
+                New XElement(N + "ExigibilidadeISS", "1")),
+            New XElement(N + "Prestador", New XElement(N + "CpfCnpj", New XElement(N + "Cnpj", Digitos(CNPJ_Prestador)))),
+            Tomador_XML,
+            New XElement(N + "OptanteSimplesNacional", "2"),
+            New XElement(N + "IncentivoFiscal", "2"))
+        Return New XDocument(New XElement(N + "EnviarLoteRpsEnvio",
+            New XElement(N + "LoteRps", New XAttribute("Id", "L" & Nota.Numero_RPS), New XAttribute("versao", "2.02"),
+                New XElement(N + "NumeroLote", Nota.Numero_RPS),
+                New XElement(N + "CpfCnpj", New XElement(N + "Cnpj", Digitos(CNPJ_Prestador))),
+                New XElement(N + "QuantidadeRps", 1),
+                New XElement(N + "ListaRps", New XElement(N + "Rps", Declaracao)))))
+    End Function
+
+    ''' <summary>
+    ''' Makes the RPS of the movement: its note row (View_Movimento_Resumo_NFSe, with the next RPS number the first
+    ''' time) with the movement's sequence, customer and date, and the batch built from its services and NFS-e data
+    ''' (Montar_XML_RPS); returns the batch's XML, the row being Item_Selecionado.
+    ''' </summary>
+    Public Function Gerar_RPS_Movimento(Ordem_Movimento As Integer) As String
+        Dim Servico As String = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Servico))
+        Dim Filial = Ambiente.Filial_Atual.Instancia
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Movimento = Contexto.Set(Of Movimento)().FirstOrDefault(Function(M) M.Ordem = Ordem_Movimento)
+            If Movimento Is Nothing Then Throw New InvalidOperationException("Grave a movimentação antes de enviar a NFS-e.")
+            Dim Servicos = Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking().Where(Function(I) I.Ordem_Movimento = Ordem_Movimento AndAlso I.Tipo = Servico AndAlso Not I.Linha_Excluida).
+                               OrderBy(Function(I) I.Numero_Linha).ToList()
+            Dim Dados = Contexto.Set(Of Movimento_Dados_NFSe)().AsNoTracking().FirstOrDefault(Function(D) D.Ordem_Movimento = Ordem_Movimento)
+            Dim Ordem_Cli_For As Integer = Movimento.Ordem_Cli_For
+            Dim Tomador = Contexto.Set(Of Cli_For)().AsNoTracking().FirstOrDefault(Function(C) C.Ordem = Ordem_Cli_For)
+            Dim Ordem_Cidade As Integer = CInt(Filial.Ordem_Cidade)
+            Dim Municipio = Contexto.Set(Of Cidades)().Where(Function(C) C.Ordem = Ordem_Cidade).Select(Function(C) C.Cod_Ibge).FirstOrDefault()
+            Dim Notas = Contexto.Set(Of View_Movimento_Resumo_NFSe)()
+            Dim Nota = Notas.FirstOrDefault(Function(R) R.Ordem_Movimento = Ordem_Movimento)
+            If Nota Is Nothing Then
+                Dim Ultimo As Integer? = Notas.Max(Function(R) CType(R.Numero_RPS, Integer?))
+                Nota = Notas.Add(New View_Movimento_Resumo_NFSe With {.Ordem_Movimento = Ordem_Movimento, .Numero_RPS = If(Ultimo, 0) + 1, .Situacao = ""})
+            End If
+            If Nota.Situacao = "A" Then Throw New InvalidOperationException("A NFS-e já está autorizada.")
+            With Nota
+                .Sequencia = Movimento.Sequencia
+                .Data_Emissao = Date.Now
+                .Ordem_Cli_For = Ordem_Cli_For
+                .Cli_For_Nome = If(Tomador Is Nothing, "", Tomador.Nome)
+            End With
+            Dim XML = Montar_XML_RPS(Nota, Dados, Servicos, Tomador, CStr(Filial.CNPJ), Municipio).ToString(SaveOptions.DisableFormatting)
+            Contexto.SaveChanges()
+            Item_Selecionado = Nota
+            Return XML
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Makes the RPS of the movement (Gerar_RPS_Movimento) and sends it to the city; the failure (the city's refusal)
+    ''' is kept in the note (E) and in Lista_Erros.
+    ''' </summary>
+    Public Sub Enviar_NFSe_Movimento(Ordem_Movimento As Integer)
+        Lista_Erros.Clear()
+        Mensagem = "Enviando o RPS"
+        Try
+            Enviar_RPS(Gerar_RPS_Movimento(Ordem_Movimento), Item_Selecionado)
+        Catch ex As Exception
+            Lista_Erros.Add(ex.Message)
+        End Try
+        Mensagem = ""
+    End Sub
+
+    ''' <summary>Sends the batch of the note's RPS; a refusal is kept in the note (E) with its reason and thrown.</summary>
+    Private Sub Enviar_RPS(XML_Lote As String, Nota As View_Movimento_Resumo_NFSe)
+        Dim Filial = Ambiente.Filial_Atual.Instancia
+        Try
+            Call New Servico_NFSe_Prefeitura().Enviar_Lote_RPS(XML_Lote, Nota.Numero_RPS, If(Filial Is Nothing, "", CStr(Filial.CNPJ)))
+        Catch ex As Exception
+            Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+                Dim Ordem As Integer = Nota.Ordem
+                Dim Gravada = Contexto.Set(Of View_Movimento_Resumo_NFSe)().FirstOrDefault(Function(R) R.Ordem = Ordem)
+                If Gravada IsNot Nothing Then
+                    Gravada.Situacao = "E"
+                    Gravada.Mensagem_Retorno = ex.Message
+                    Contexto.SaveChanges()
+                End If
+            End Using
+            Nota.Situacao = "E"
+            Nota.Mensagem_Retorno = ex.Message
+            Throw
+        End Try
+    End Sub
+#End Region
 
 End Class

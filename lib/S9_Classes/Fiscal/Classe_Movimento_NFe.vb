@@ -1,5 +1,7 @@
 Imports System.Globalization
 Imports System.IO
+Imports System.Security.Cryptography.X509Certificates
+Imports System.Security.Cryptography.Xml
 Imports System.Threading.Tasks
 Imports System.Xml.Linq
 Imports S9_Ambiente
@@ -288,12 +290,13 @@ Public Class Classe_Movimento_NFe
     ''' <summary>
     ''' Sends the selected notes (or the current one) to the SEFAZ; Somente_Exportar only marks them as exported to an
     ''' external program ("X") with their XML written. The errors go to Lista_Erros, one per note; Terminou_Enviar is
-    ''' raised at the end.
+    ''' raised at the end, both on the caller's (the screen's) thread.
     ''' </summary>
-    Public Function Enviar_NFe_Selecionadas(Somente_Exportar As Boolean, Pasta_Exportacao As String) As Task
+    Public Async Function Enviar_NFe_Selecionadas(Somente_Exportar As Boolean, Pasta_Exportacao As String) As Task
         ' The exit date is asked before the sending starts: its handler opens a window, which only the screen's thread can.
         If Not Dados_Hora_Saida_NFe.Preenchido AndAlso Not Somente_Exportar Then RaiseEvent Chama_Tela_Data_Saida()
-        Return Task.Run(Sub()
+        Dim Erros As New List(Of String)
+        Await Task.Run(Sub()
                             Dim Notas = If(Lista_Selecionada.Count > 0, Lista_Selecionada.ToList(), If(Item_Selecionado Is Nothing, New List(Of View_Movimento_Resumo_NFe), New List(Of View_Movimento_Resumo_NFe) From {Item_Selecionado}))
                             For Each Nota In Notas
                                 Mensagem = "Enviando NF-e de sequência " & Nota.Sequencia
@@ -307,13 +310,16 @@ Public Class Classe_Movimento_NFe
                                         Gravar_Autorizacao(Nota, Retorno_Consulta_Situacao.Ler_Autorizacao(New Servico_NFe_SEFAZ().Autorizar(Nota.XML_NFe, UF_Filial(), Producao_Filial())))
                                     End If
                                 Catch ex As Exception
-                                    Lista_Erros.Add("Sequência " & Nota.Sequencia & ": " & ex.Message)
+                                    Erros.Add("Sequência " & Nota.Sequencia & ": " & ex.Message)
                                     RaiseEvent Erro(ex)
                                 End Try
                             Next
-                            Mensagem = ""
-                            RaiseEvent Terminou_Enviar()
                         End Sub)
+        For Each Erro_Nota In Erros
+            Lista_Erros.Add(Erro_Nota)
+        Next
+        Mensagem = ""
+        RaiseEvent Terminou_Enviar()
     End Function
 
     ''' <summary>Asks the SEFAZ the situation of the selected note; RetconsSitNFe holds the answer.</summary>
@@ -489,14 +495,26 @@ Public Class Classe_Movimento_NFe
                 Notas.Add(Nota)
             End If
             Dim Destinatario As Cli_For = Contexto.Set(Of Cli_For)().FirstOrDefault(Function(C) C.Ordem = Ordem_Cli_For)
+            Dim Entrada As Boolean = Movimento.Entrada_Saida_Enum = S9_Ambiente.Enumerador.Tipos_Operacao.Entrada
+            Dim Dados = Dados_Fiscais_Itens(Contexto, Itens, Entrada, Movimento.Controlador_Operacoes.Linha.Ordem, If(Destinatario Is Nothing, CStr(Filial.UF), Destinatario.Estado))
+            ' A complementary note (finality 2) refers to the note of the movement it complements.
+            Dim Finalidade As String = If({"2", "3", "4"}.Contains(Movimento.Linha.Finalidade), Movimento.Linha.Finalidade, "1")
+            Dim Ordem_Referenciado As Integer = Movimento.Linha.Ordem_Movimento_Referenciado.GetValueOrDefault()
+            Dim Chave_Referenciada As String = If(Ordem_Referenciado = 0, "", Notas.Where(Function(N) N.Ordem_Movimento = Ordem_Referenciado AndAlso N.Modelo = "55" AndAlso N.Chave_Acesso <> "").
+                                                                               Select(Function(N) N.Chave_Acesso).FirstOrDefault())
+            If Finalidade = Classe_Movimento_NFe_Complementar.Finalidade_Complementar AndAlso String.IsNullOrEmpty(Chave_Referenciada) Then
+                Throw New InvalidOperationException("A NF-e da nota de origem da nota complementar não foi encontrada.")
+            End If
             With Nota
                 .Sequencia = Movimento.Linha.Sequencia
-                .Tipo_Movimento = If(Movimento.Entrada_Saida_Enum = S9_Ambiente.Enumerador.Tipos_Operacao.Entrada, "E", "S")
+                .Tipo_Movimento = If(Entrada, "E", "S")
                 .Data_Emissao = Date.Now
                 .Ordem_Cli_For = Ordem_Cli_For
                 .Nome_Cli_For = If(Destinatario Is Nothing, "", Destinatario.Nome)
-                .XML_NFe = Montar_XML_NFe(Nota, CStr(Filial.UF), CStr(Filial.CNPJ), CStr(Filial.Nome), CStr(Filial.IE), Destinatario, Itens, Natureza, CFOP,
-                                          Classe_NFe_Contingencia.Tipo_Emissao_Atual(Identificacao), New Random().Next(1, 99999999), CBool(Filial.NFe_Producao)).ToString(SaveOptions.DisableFormatting)
+                Dim XML = Montar_XML_NFe(Nota, CStr(Filial.UF), CStr(Filial.CNPJ), CStr(Filial.Nome), CStr(Filial.IE), Destinatario, Itens, Natureza, CFOP,
+                                         Classe_NFe_Contingencia.Tipo_Emissao_Atual(Identificacao), New Random().Next(1, 99999999), CBool(Filial.NFe_Producao),
+                                         Function(I) If(Dados.ContainsKey(I), Dados(I), Nothing), Finalidade, Chave_Referenciada)
+                .XML_NFe = Assinar_XML(XML, Certificado_Filial(Contexto, Ordem_Filial)).ToString(SaveOptions.DisableFormatting)
                 .Situacao = ""
                 .Mensagem_Retorno = ""
             End With
@@ -504,6 +522,76 @@ Public Class Classe_Movimento_NFe
         End Using
         Acha1(Ordem_Movimento, Identificacao)
     End Sub
+
+    ''' <summary>
+    ''' The NCM and unit of each item's product and the operation of its tax class (of entries or exits, the item's own
+    ''' class of entry first) for the movement's operation and the recipient's state (Nothing when the class has none).
+    ''' </summary>
+    Friend Shared Function Dados_Fiscais_Itens(Contexto As S9DbContext, Itens As List(Of View_Movimento_Prod_Serv), Entrada As Boolean,
+                                                Ordem_Operacao As Integer, UF As String) As Dictionary(Of View_Movimento_Prod_Serv, Dados_Fiscais_Item)
+        Dim Ordens = Itens.Select(Function(I) I.Ordem_Prod_Serv.GetValueOrDefault()).Distinct().ToList()
+        Dim Produtos = Contexto.Set(Of Prod_Serv)().AsNoTracking().Where(Function(P) Ordens.Contains(P.Ordem)).ToList()
+        Dim Ordens_NCM = Produtos.Select(Function(P) P.Ordem_NCM).Distinct().ToList()
+        Dim Ordens_Unidade = Produtos.Select(Function(P) P.Ordem_Unidade_Venda).Distinct().ToList()
+        Dim NCMs = Contexto.Set(Of NCM)().AsNoTracking().Where(Function(C) Ordens_NCM.Contains(C.Ordem)).ToDictionary(Function(C) C.Ordem, Function(C) C.Codigo)
+        Dim Unidades = Contexto.Set(Of Unidades_Venda)().AsNoTracking().Where(Function(U) Ordens_Unidade.Contains(U.Ordem)).ToDictionary(Function(U) U.Ordem, Function(U) U.Codigo)
+        Dim Classes = Contexto.Set(Of View_Classe_Imposto_Operacao)().AsNoTracking().Where(Function(O) O.Ordem_Operacao = Ordem_Operacao).ToList()
+        Dim Estado As String = If(UF, "").Trim().ToUpperInvariant()
+        Dim Dados As New Dictionary(Of View_Movimento_Prod_Serv, Dados_Fiscais_Item)
+        For Each Item In Itens
+            Dim Produto = Produtos.FirstOrDefault(Function(P) P.Ordem = Item.Ordem_Prod_Serv.GetValueOrDefault())
+            If Produto Is Nothing Then Continue For
+            Dim Ordem_Classe As Integer = If(Entrada, If(Item.Ordem_Classe_Imposto_Entrada <> 0, Item.Ordem_Classe_Imposto_Entrada, Produto.Ordem_Classe_Imposto_Entrada), Produto.Ordem_Classe_Imposto_Saida)
+            Dados(Item) = New Dados_Fiscais_Item With {
+                .NCM = If(NCMs.ContainsKey(Produto.Ordem_NCM), JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(NCMs(Produto.Ordem_NCM)), ""),
+                .Unidade = If(Unidades.ContainsKey(Produto.Ordem_Unidade_Venda), Unidades(Produto.Ordem_Unidade_Venda), ""),
+                .Classe_Imposto = Classes.FirstOrDefault(Function(O) O.Ordem_Classe_Imposto = Ordem_Classe AndAlso Classe_Classe_Imposto_Operacao.Lista_Estados(O.Estados).Contains(Estado))}
+        Next
+        Return Dados
+    End Function
+
+    ''' <summary>
+    ''' The branch's digital certificate (Filiais_Certificados) as installed, with its private key, for the user of this
+    ''' computer; says which is missing when the branch has none, or when none of its certificates is installed.
+    ''' </summary>
+    Private Shared Function Certificado_Filial(Contexto As S9DbContext, Ordem_Filial As Integer) As X509Certificate2
+        Dim Certificados = Contexto.Set(Of Filiais_Certificados)().AsNoTracking().Where(Function(C) C.Ordem_Filial = Ordem_Filial).ToList()
+        If Certificados.Count = 0 Then Throw New InvalidOperationException("A filial não tem certificado digital configurado (Parâmetros da Filial, Certificados); a nota não pode ser assinada.")
+        Dim Repositorio As New X509Store(StoreName.My, StoreLocation.CurrentUser)
+        Try
+            Repositorio.Open(OpenFlags.ReadOnly)
+            For Each Certificado In Certificados.OrderByDescending(Function(C) C.Validade)
+                Dim Achados = Repositorio.Certificates.Find(X509FindType.FindByThumbprint, Certificado.Impressao_Digital, False)
+                If Achados.Count > 0 AndAlso Achados(0).HasPrivateKey Then Return Achados(0)
+            Next
+        Finally
+            Repositorio.Close()
+        End Try
+        Throw New InvalidOperationException("O certificado digital da filial (" & Certificados.First().Nome & ") não está instalado neste computador; a nota não pode ser assinada.")
+    End Function
+
+    ''' <summary>
+    ''' Signs the note's infNFe (enveloped XML signature, canonical XML, RSA-SHA1 with the SHA-1 digest the NF-e layout
+    ''' asks) with the certificate; the Signature is added to the NFe element after infNFe.
+    ''' </summary>
+    Public Shared Function Assinar_XML(Nota As XDocument, Certificado As X509Certificate2) As XDocument
+        Dim Documento As New Xml.XmlDocument With {.PreserveWhitespace = True}
+        Using Leitor = Nota.CreateReader()
+            Documento.Load(Leitor)
+        End Using
+        Dim Inf = DirectCast(Documento.GetElementsByTagName("infNFe", Namespace_NFe)(0), Xml.XmlElement)
+        Dim Assinatura As New SignedXml(Documento) With {.SigningKey = Certificado.GetRSAPrivateKey()}
+        Assinatura.SignedInfo.SignatureMethod = SignedXml.XmlDsigRSASHA1Url
+        Dim Referencia As New Reference("#" & Inf.GetAttribute("Id")) With {.DigestMethod = SignedXml.XmlDsigSHA1Url}
+        Referencia.AddTransform(New XmlDsigEnvelopedSignatureTransform())
+        Referencia.AddTransform(New XmlDsigC14NTransform())
+        Assinatura.AddReference(Referencia)
+        Assinatura.KeyInfo = New KeyInfo()
+        Assinatura.KeyInfo.AddClause(New KeyInfoX509Data(Certificado))
+        Assinatura.ComputeSignature()
+        Inf.ParentNode.AppendChild(Documento.ImportNode(Assinatura.GetXml(), True))
+        Return XDocument.Parse(Documento.OuterXml)
+    End Function
 
     ''' <summary>
     ''' Generates the note of the movement and sends it to the SEFAZ for authorisation. Authorised (cStat 100 in the
@@ -568,7 +656,7 @@ Public Class Classe_Movimento_NFe
                 Sufixo = "-procEventoNFe-CCe.xml"
             Case Tipo_XML.Distribuicao, Tipo_XML.XML_Distribuicao
                 If String.IsNullOrEmpty(Nota.Protocolo_Autorizacao) Then Throw New InvalidOperationException("A nota não foi autorizada.")
-                Conteudo = Nota.XML_NFe
+                Conteudo = Montar_nfeProc(Nota)
                 Sufixo = "-procNFe.xml"
             Case Else
                 Conteudo = Nota.XML_NFe
@@ -585,6 +673,28 @@ Public Class Classe_Movimento_NFe
         Dim Arquivo As String = Path.Combine(Pasta, Nota.Chave_Acesso & Sufixo)
         File.WriteAllText(Arquivo, Conteudo, Text.Encoding.UTF8)
         Return Arquivo
+    End Function
+
+    ''' <summary>
+    ''' The authorised note as distributed (nfeProc): the note with its protocol (protNFe: environment, key, protocol
+    ''' number, digest of its signature, cStat 100 and reason) when the protocol is stored; the note's XML as it is when
+    ''' it has no protocol or already holds one.
+    ''' </summary>
+    Public Shared Function Montar_nfeProc(Nota As View_Movimento_Resumo_NFe) As String
+        If String.IsNullOrEmpty(Nota.XML_NFe) OrElse String.IsNullOrEmpty(Nota.Protocolo_Autorizacao) Then Return Nota.XML_NFe
+        Dim N As XNamespace = Namespace_NFe
+        Dim XML = XDocument.Parse(Nota.XML_NFe)
+        If XML.Root.Name <> N + "NFe" Then Return Nota.XML_NFe
+        Dim Valor = Function(Nome As String) If(XML.Descendants().FirstOrDefault(Function(E) E.Name.LocalName = Nome)?.Value, "")
+        Dim Protocolo As New XElement(N + "infProt",
+            New XElement(N + "tpAmb", Valor("tpAmb")),
+            New XElement(N + "chNFe", Nota.Chave_Acesso),
+            New XElement(N + "nProt", Nota.Protocolo_Autorizacao))
+        If Valor("DigestValue") <> "" Then Protocolo.Add(New XElement(N + "digVal", Valor("DigestValue")))
+        Protocolo.Add(New XElement(N + "cStat", "100"), New XElement(N + "xMotivo", If(String.IsNullOrEmpty(Nota.Mensagem_Retorno), "Autorizado o uso da NF-e", Nota.Mensagem_Retorno)))
+        Return New XDocument(New XDeclaration("1.0", "UTF-8", Nothing),
+                             New XElement(N + "nfeProc", New XAttribute("versao", "4.00"), XML.Root,
+                                          New XElement(N + "protNFe", New XAttribute("versao", "4.00"), Protocolo))).ToString(SaveOptions.DisableFormatting)
     End Function
 
     ''' <summary>The IBGE code of a state ("SP" 35), used in the access key and the cUF of the note.</summary>
@@ -647,14 +757,33 @@ Public Class Classe_Movimento_NFe
     End Function
 
     ''' <summary>
+    ''' What an item of the note takes from its product and tax class beyond the movement's item: the NCM, the unit and
+    ''' the operation of the product's tax class that applies (its CSTs when the item has none, the rates of IPI, PIS
+    ''' and COFINS, the reduced base and the substitution's MVA and rate); Nothing when the class has none.
+    ''' </summary>
+    Public Class Dados_Fiscais_Item
+        Public Property NCM As String = ""
+        Public Property Unidade As String = ""
+        Public Property Classe_Imposto As View_Classe_Imposto_Operacao
+    End Class
+
+    ''' <summary>The taxes of the items summed into the note's totals (ICMSTot).</summary>
+    Private Class Totais_Impostos
+        Public Base_ICMS, ICMS, Base_ST, ST, IPI, PIS, COFINS As Decimal
+    End Class
+
+    ''' <summary>
     ''' Builds the XML of a note (layout 4.00, not signed): ide with the access key (written into Nota.Chave_Acesso),
-    ''' the issuer, the recipient (CPF or CNPJ), one det per item (its own CFOP, else CFOP; value = quantity x unit price,
-    ''' discount the item's discount value) and the ICMSTot totals of products, discounts and note.
+    ''' its finality and, when it refers to another note, that note's key (NFref), the issuer, the recipient (CPF or
+    ''' CNPJ), one det per item (its own CFOP, else CFOP; value = quantity x unit price, discount the item's discount
+    ''' value; NCM and unit of Dados_Itens; the tax groups of the item's CSTs, else of its tax class) and the ICMSTot
+    ''' totals of products, discounts, taxes and note.
     ''' </summary>
     Public Shared Function Montar_XML_NFe(Nota As View_Movimento_Resumo_NFe, UF_Emitente As String, CNPJ_Emitente As String, Nome_Emitente As String,
                                           IE_Emitente As String, Destinatario As Cli_For, Itens As IEnumerable(Of View_Movimento_Prod_Serv),
                                           Natureza_Operacao As String, CFOP As String, Tipo_Emissao As NFe_Tipo_Emissao, Codigo_Numerico As Integer,
-                                          Producao As Boolean) As XDocument
+                                          Producao As Boolean, Optional Dados_Itens As Func(Of View_Movimento_Prod_Serv, Dados_Fiscais_Item) = Nothing,
+                                          Optional Finalidade As String = "1", Optional Chave_Referenciada As String = "") As XDocument
         Dim N As XNamespace = Namespace_NFe
         Dim Cultura = CultureInfo.InvariantCulture
         Dim Valor2 = Function(V As Decimal) Math.Round(V, 2, MidpointRounding.AwayFromZero).ToString("0.00", Cultura)
@@ -664,9 +793,13 @@ Public Class Classe_Movimento_NFe
         Dim NFCe As Boolean = Nota.Modelo = "65"
 
         Dim Detalhes As New List(Of XElement)
+        Dim Totais As New Totais_Impostos
         Dim Total_Produtos As Decimal = 0, Total_Desconto As Decimal = 0, Numero_Item As Integer = 0
         For Each Item In Itens
             Numero_Item += 1
+            Dim Dados As Dados_Fiscais_Item = If(Dados_Itens Is Nothing, Nothing, Dados_Itens(Item))
+            If Dados Is Nothing Then Dados = New Dados_Fiscais_Item
+            Dim Unidade As String = If(String.IsNullOrEmpty(Dados.Unidade), "UN", Dados.Unidade)
             Dim Valor_Produto As Decimal = Math.Round(Item.Quantidade * Item.Preco_Unitario, 2, MidpointRounding.AwayFromZero)
             Dim Desconto As Decimal = Item.Desconto_Valor
             Dim CFOP_Item As String = If(String.IsNullOrEmpty(Item.Codigo_CFOP_Prod_NF), Item.CFOP_NF, Item.Codigo_CFOP_Prod_NF)
@@ -675,19 +808,23 @@ Public Class Classe_Movimento_NFe
             Dim Produto As New XElement(N + "prod",
                 New XElement(N + "cProd", Item.Codigo),
                 New XElement(N + "cEAN", "SEM GTIN"),
-                New XElement(N + "xProd", Item.Nome),
-                New XElement(N + "CFOP", If(String.IsNullOrEmpty(CFOP_Item), CFOP, CFOP_Item)),
-                New XElement(N + "uCom", "UN"),
+                New XElement(N + "xProd", Item.Nome))
+            If Not String.IsNullOrEmpty(Dados.NCM) Then Produto.Add(New XElement(N + "NCM", Dados.NCM))
+            Produto.Add(New XElement(N + "CFOP", If(String.IsNullOrEmpty(CFOP_Item), CFOP, CFOP_Item)),
+                New XElement(N + "uCom", Unidade),
                 New XElement(N + "qCom", Item.Quantidade.ToString("0.0000", Cultura)),
                 New XElement(N + "vUnCom", Item.Preco_Unitario.ToString("0.00########", Cultura)),
                 New XElement(N + "vProd", Valor2(Valor_Produto)),
                 New XElement(N + "cEANTrib", "SEM GTIN"),
-                New XElement(N + "uTrib", "UN"),
+                New XElement(N + "uTrib", Unidade),
                 New XElement(N + "qTrib", Item.Quantidade.ToString("0.0000", Cultura)),
                 New XElement(N + "vUnTrib", Item.Preco_Unitario.ToString("0.00########", Cultura)))
             If Desconto > 0 Then Produto.Add(New XElement(N + "vDesc", Valor2(Desconto)))
             Produto.Add(New XElement(N + "indTot", "1"))
-            Detalhes.Add(New XElement(N + "det", New XAttribute("nItem", Numero_Item), Produto))
+            Dim Det As New XElement(N + "det", New XAttribute("nItem", Numero_Item), Produto)
+            Dim Imposto = Montar_Impostos_Item(N, Item, Dados.Classe_Imposto, Valor_Produto - Desconto, Not NFCe, Totais)
+            If Imposto.HasElements Then Det.Add(Imposto)
+            Detalhes.Add(Det)
         Next
         If Numero_Item = 0 Then Throw New InvalidOperationException("A nota não tem itens.")
 
@@ -705,11 +842,12 @@ Public Class Classe_Movimento_NFe
             New XElement(N + "tpEmis", CInt(Tipo_Emissao)),
             New XElement(N + "cDV", Chave.Substring(43)),
             New XElement(N + "tpAmb", If(Producao, "1", "2")),
-            New XElement(N + "finNFe", "1"),
+            New XElement(N + "finNFe", If(String.IsNullOrEmpty(Finalidade), "1", Finalidade)),
             New XElement(N + "indFinal", If(NFCe, "1", "0")),
             New XElement(N + "indPres", "1"),
             New XElement(N + "procEmi", "0"),
             New XElement(N + "verProc", Ambiente.Versao_Shop.Completa))
+        If Not String.IsNullOrEmpty(Chave_Referenciada) Then Ide.Add(New XElement(N + "NFref", New XElement(N + "refNFe", Chave_Referenciada)))
 
         Dim Emitente As New XElement(N + "emit",
             New XElement(N + "CNPJ", New String(CNPJ_Emitente.Where(Function(C) Char.IsDigit(C)).ToArray())),
@@ -727,19 +865,108 @@ Public Class Classe_Movimento_NFe
         End If
         Infnfe.Add(Detalhes)
 
-        Dim Total_Nota As Decimal = Total_Produtos - Total_Desconto
+        Dim Total_Nota As Decimal = Total_Produtos - Total_Desconto + Totais.ST + Totais.IPI
         Nota.Valor_Total = Total_Nota
         Infnfe.Add(New XElement(N + "total", New XElement(N + "ICMSTot",
-            New XElement(N + "vBC", "0.00"), New XElement(N + "vICMS", "0.00"), New XElement(N + "vICMSDeson", "0.00"),
-            New XElement(N + "vFCP", "0.00"), New XElement(N + "vBCST", "0.00"), New XElement(N + "vST", "0.00"),
+            New XElement(N + "vBC", Valor2(Totais.Base_ICMS)), New XElement(N + "vICMS", Valor2(Totais.ICMS)), New XElement(N + "vICMSDeson", "0.00"),
+            New XElement(N + "vFCP", "0.00"), New XElement(N + "vBCST", Valor2(Totais.Base_ST)), New XElement(N + "vST", Valor2(Totais.ST)),
             New XElement(N + "vFCPST", "0.00"), New XElement(N + "vFCPSTRet", "0.00"),
             New XElement(N + "vProd", Valor2(Total_Produtos)), New XElement(N + "vFrete", "0.00"), New XElement(N + "vSeg", "0.00"),
-            New XElement(N + "vDesc", Valor2(Total_Desconto)), New XElement(N + "vII", "0.00"), New XElement(N + "vIPI", "0.00"),
-            New XElement(N + "vIPIDevol", "0.00"), New XElement(N + "vPIS", "0.00"), New XElement(N + "vCOFINS", "0.00"),
+            New XElement(N + "vDesc", Valor2(Total_Desconto)), New XElement(N + "vII", "0.00"), New XElement(N + "vIPI", Valor2(Totais.IPI)),
+            New XElement(N + "vIPIDevol", "0.00"), New XElement(N + "vPIS", Valor2(Totais.PIS)), New XElement(N + "vCOFINS", Valor2(Totais.COFINS)),
             New XElement(N + "vOutro", "0.00"), New XElement(N + "vNF", Valor2(Total_Nota)))))
         Infnfe.Add(New XElement(N + "transp", New XElement(N + "modFrete", "9")))
 
         Return New XDocument(New XDeclaration("1.0", "UTF-8", Nothing), New XElement(N + "NFe", Infnfe))
+    End Function
+
+    ''' <summary>
+    ''' The imposto group of an item: ICMS of its CST/CSOSN (the item's, else its tax class's) with the item's origin,
+    ''' base, rate and value (deferral of CST 51, Simples credit of CSOSN 101/201/900; the substitution of CST 10, 30,
+    ''' 70, 90 and CSOSN 201 to 203, 900 on the value plus IPI raised by the class's MVA, at the class's rate, less the
+    ''' own ICMS), IPI when the item has its CST (model 55 only), PIS and COFINS of their CST at the class's rates; a
+    ''' tax with no CST is left out. The values are added to Totais.
+    ''' </summary>
+    Private Shared Function Montar_Impostos_Item(N As XNamespace, Item As View_Movimento_Prod_Serv, Classe As View_Classe_Imposto_Operacao,
+                                                 Valor As Decimal, Com_IPI As Boolean, Totais As Totais_Impostos) As XElement
+        Dim Cultura = CultureInfo.InvariantCulture
+        Dim Arredondar = Function(V As Decimal) Math.Round(V, 2, MidpointRounding.AwayFromZero)
+        Dim Texto2 = Function(V As Decimal) Arredondar(V).ToString("0.00", Cultura)
+        Dim Texto4 = Function(V As Decimal) V.ToString("0.00##", Cultura)
+        Dim Ou_Classe = Function(Do_Item As String, Da_Classe As String) If(String.IsNullOrWhiteSpace(Do_Item), If(Da_Classe, "").Trim(), Do_Item.Trim())
+        Dim Imposto As New XElement(N + "imposto")
+
+        ' IPI first: its value joins the substitution's base.
+        Dim IPI As XElement = Nothing, Valor_IPI As Decimal = 0
+        Dim CST_IPI As String = If(Item.IPI_CST, "").Trim()
+        If Com_IPI AndAlso CST_IPI <> "" Then
+            If {"00", "49", "50", "99"}.Contains(CST_IPI) Then
+                Dim Percentual As Decimal = If(Classe Is Nothing, 0D, Classe.IPI_Percentual)
+                Valor_IPI = Arredondar(Valor * Percentual / 100D)
+                IPI = New XElement(N + "IPI", New XElement(N + "cEnq", "999"), New XElement(N + "IPITrib", New XElement(N + "CST", CST_IPI),
+                          New XElement(N + "vBC", Texto2(Valor)), New XElement(N + "pIPI", Texto4(Percentual)), New XElement(N + "vIPI", Texto2(Valor_IPI))))
+            Else
+                IPI = New XElement(N + "IPI", New XElement(N + "cEnq", "999"), New XElement(N + "IPINT", New XElement(N + "CST", CST_IPI)))
+            End If
+            Totais.IPI += Valor_IPI
+        End If
+
+        Dim CST As String = Ou_Classe(Item.ICMS_CST_CSOSN, If(Classe Is Nothing, "", Classe.ICMS_CST_CSOSN))
+        If CST <> "" Then
+            Dim Simples As Boolean = CST.Length = 3
+            Dim Grupo As New XElement(N + ("ICMS" & If(Simples, "SN", "") & CST), New XElement(N + "orig", Item.Origem_Mercadoria), New XElement(N + If(Simples, "CSOSN", "CST"), CST))
+            Dim Proprio As Boolean = {"00", "10", "20", "51", "70", "90", "900"}.Contains(CST)
+            If Proprio Then
+                Grupo.Add(New XElement(N + "modBC", "3"))
+                If {"20", "70"}.Contains(CST) Then Grupo.Add(New XElement(N + "pRedBC", Texto4(If(Classe Is Nothing, 0D, Classe.ICMS_Norm_Percentual_Base_Reduzida))))
+                Grupo.Add(New XElement(N + "vBC", Texto2(Item.ICMS_Normal_Base)), New XElement(N + "pICMS", Texto4(Item.ICMS_Normal_Percentual)))
+                If CST = "51" Then
+                    Grupo.Add(New XElement(N + "vICMSOp", Texto2(Item.ICMS_Diferido_Valor_Operacao)), New XElement(N + "pDif", Texto4(Item.ICMS_Diferido_Percentual)),
+                              New XElement(N + "vICMSDif", Texto2(Item.ICMS_Diferido_Valor_Diferimento)))
+                End If
+                Grupo.Add(New XElement(N + "vICMS", Texto2(Item.ICMS_Normal_Valor)))
+                Totais.Base_ICMS += Item.ICMS_Normal_Base
+                Totais.ICMS += Item.ICMS_Normal_Valor
+            End If
+            If {"10", "30", "70", "90", "201", "202", "203", "900"}.Contains(CST) AndAlso Classe IsNot Nothing AndAlso Classe.ICMS_Calcula_Subst Then
+                Dim Base_ST As Decimal = Arredondar((Valor + Valor_IPI) * (1D + Classe.ICMS_Subst_Percentual_MVA / 100D))
+                Dim Valor_ST As Decimal = Math.Max(0D, Arredondar(Base_ST * Classe.ICMS_Subst_Percentual_ICMS / 100D) - If(Proprio, Item.ICMS_Normal_Valor, 0D))
+                Grupo.Add(New XElement(N + "modBCST", "4"), New XElement(N + "pMVAST", Texto4(Classe.ICMS_Subst_Percentual_MVA)), New XElement(N + "vBCST", Texto2(Base_ST)),
+                          New XElement(N + "pICMSST", Texto4(Classe.ICMS_Subst_Percentual_ICMS)), New XElement(N + "vICMSST", Texto2(Valor_ST)))
+                Totais.Base_ST += Base_ST
+                Totais.ST += Valor_ST
+            End If
+            If {"101", "201", "900"}.Contains(CST) Then
+                Dim Credito As Decimal = If(Item.ICMS_Simples_Base = 0, 0D, Math.Round(Item.ICMS_Simples_Valor * 100D / Item.ICMS_Simples_Base, 4))
+                Grupo.Add(New XElement(N + "pCredSN", Texto4(Credito)), New XElement(N + "vCredICMSSN", Texto2(Item.ICMS_Simples_Valor)))
+            End If
+            ' The situations that share a group of the layout are written in it.
+            Select Case CST
+                Case "41", "50" : Grupo.Name = N + "ICMS40"
+                Case "103", "300", "400" : Grupo.Name = N + "ICMSSN102"
+                Case "203" : Grupo.Name = N + "ICMSSN202"
+            End Select
+            Imposto.Add(New XElement(N + "ICMS", Grupo))
+        End If
+        If IPI IsNot Nothing Then Imposto.Add(IPI)
+
+        Dim CST_PIS_COFINS As String = Ou_Classe(Item.PIS_COFINS_CST, If(Classe Is Nothing, "", Classe.PIS_COFINS_CST))
+        If CST_PIS_COFINS <> "" Then
+            For Each Tributo In {"PIS", "COFINS"}
+                Dim Percentual As Decimal = If(Classe Is Nothing, 0D, If(Tributo = "PIS", Classe.PIS_Percentual_Norm, Classe.COFINS_Percentual_Norm))
+                Dim Grupo As XElement
+                If {"04", "05", "06", "07", "08", "09"}.Contains(CST_PIS_COFINS) Then
+                    Grupo = New XElement(N + (Tributo & "NT"), New XElement(N + "CST", CST_PIS_COFINS))
+                Else
+                    Dim Valor_Tributo As Decimal = Arredondar(Valor * Percentual / 100D)
+                    Grupo = New XElement(N + (Tributo & If({"01", "02"}.Contains(CST_PIS_COFINS), "Aliq", "Outr")), New XElement(N + "CST", CST_PIS_COFINS),
+                                         New XElement(N + "vBC", Texto2(Valor)), New XElement(N + ("p" & Tributo), Texto4(Percentual)), New XElement(N + ("v" & Tributo), Texto2(Valor_Tributo)))
+                    If Tributo = "PIS" Then Totais.PIS += Valor_Tributo Else Totais.COFINS += Valor_Tributo
+                End If
+                Imposto.Add(New XElement(N + Tributo, Grupo))
+            Next
+        End If
+        Return Imposto
     End Function
 #End Region
 

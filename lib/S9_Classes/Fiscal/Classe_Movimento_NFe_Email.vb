@@ -57,7 +57,7 @@ Public Class Classe_Movimento_NFe_Email
                                     Dim Assunto As String = If(Layout Is Nothing OrElse String.IsNullOrEmpty(Layout.Assunto), Documento & " nº " & Nota.Numero, Layout.Assunto)
                                     Dim Texto As String = Classe_Configuracoes_Email_Layout.Texto_Com_Layout(Layout,
                                                           Documento & " nº " & Nota.Numero & " série " & Nota.Serie & vbCrLf & "Chave de acesso: " & Nota.Chave_Acesso)
-                                    Classe_Configuracoes_Email.Enviar_Com_Xml(Config, Destinos, Assunto, Texto, Nota.XML_NFe, Nota.Chave_Acesso & "-procNFe.xml")
+                                    Classe_Configuracoes_Email.Enviar_Com_Xml(Config, Destinos, Assunto, Texto, Classe_Movimento_NFe.Montar_nfeProc(Nota), Nota.Chave_Acesso & "-procNFe.xml")
                                 End Using
                                 _Envio.Controlador_NFe.Mensagem = "E-mail enviado."
                                 Return Enum_Erro.OK

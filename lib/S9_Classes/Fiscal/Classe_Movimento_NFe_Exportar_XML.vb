@@ -109,14 +109,15 @@ Public Class Classe_Movimento_NFe_Exportar_XML
     End Sub
 
     ''' <summary>
-    ''' Writes the XML of each note ("chave-procNFe.xml", and "chave-procEventoNFe.xml" for a cancelled note's event) into
+    ''' Writes the XML of each note ("chave-procNFe.xml", the note with its protocol when it has one, and
+    ''' "chave-procEventoNFe.xml" for a cancelled note's event) into
     ''' Pasta; notes without XML are skipped. Returns how many files were written.
     ''' </summary>
     Public Shared Function Exportar(Notas As IEnumerable(Of View_Movimento_Resumo_NFe), Pasta As String) As Integer
         Dim Quantidade As Integer = 0
         For Each Nota In Notas
             If Not String.IsNullOrEmpty(Nota.XML_NFe) Then
-                File.WriteAllText(Path.Combine(Pasta, Nota.Chave_Acesso & "-procNFe.xml"), Nota.XML_NFe, Text.Encoding.UTF8)
+                File.WriteAllText(Path.Combine(Pasta, Nota.Chave_Acesso & "-procNFe.xml"), Classe_Movimento_NFe.Montar_nfeProc(Nota), Text.Encoding.UTF8)
                 Quantidade += 1
             End If
             If Nota.Situacao = "C" AndAlso Not String.IsNullOrEmpty(Nota.XML_Cancelamento) Then

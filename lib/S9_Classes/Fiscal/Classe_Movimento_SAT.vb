@@ -1,9 +1,11 @@
+Imports System.Xml.Linq
+Imports S9_Ambiente
 Imports S9_Classe_Dados
 Imports S9_Excecao.Excecoes.Validacao
 
 ''' <summary>
 ''' The CF-e-SAT of a sale: the checks a sale must pass to be issued in the SAT (Valida_Movimento_SAT), the sending of
-''' the sale to the device and the cancellation of its CF-e (Dispositivo_SAT). SAT_Ocorreu_Diferenca is raised when the
+''' the sale's CF-e (Montar_XML_CFe) to the device and the cancellation of its CF-e (Dispositivo_SAT). SAT_Ocorreu_Diferenca is raised when the
 ''' total the device issued differs from the sale's.
 ''' </summary>
 Public Class Classe_Movimento_SAT
@@ -87,6 +89,125 @@ Public Class Classe_Movimento_SAT
                      End Function
         Dim N As Integer = Digitos.Length
         Return Digito(N - 2) = Numeros(N - 2) AndAlso Digito(N - 1) = Numeros(N - 1)
+    End Function
+
+    ''' <summary>
+    ''' Sends the sale to the SAT (Valida_Movimento_SAT first): its CF-e is built from the sale (Montar_XML_CFe) and sent
+    ''' through the branch's device; issued (code 06000) the CF-e is written as the sale's fiscal document (model 59) and
+    ''' SAT_Ocorreu_Diferenca is raised when its total differs from the sale's. Any other answer, or the device's failure,
+    ''' is kept in Retorno_SAT and thrown.
+    ''' </summary>
+    Public Sub Enviar()
+        Retorno_SAT = New Retorno
+        Try
+            Valida_Movimento_SAT(Controlador_Movimento, True)
+            Mensagem = "Enviando o CF-e"
+            Dim Dispositivo As New Dispositivo_SAT
+            If Dispositivo.Controlador_Parametros_SAT Is Nothing Then Throw New InvalidOperationException("O SAT não foi configurado nesta filial.")
+            Dim Venda = Controlador_Movimento.Linha
+            Dim Itens = Controlador_Movimento.Controlador_Itens.Lista_Sem_Excluidos.Select(Function(I) I.Linha_Banco_Dados).ToList()
+            Dim Filial = Ambiente.Filial_Atual.Instancia
+            Dim Dados As Dictionary(Of View_Movimento_Prod_Serv, Classe_Movimento_NFe.Dados_Fiscais_Item)
+            Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+                Dados = Classe_Movimento_NFe.Dados_Fiscais_Itens(Contexto, Itens, False, Controlador_Movimento.Controlador_Operacoes.Linha.Ordem, CStr(Filial.UF))
+            End Using
+            Dim Cartoes As Decimal = Math.Min(Controlador_Movimento.Valor_Cartoes_TEF, Venda.Preco_Final_Somado)
+            Dim Pagamentos As New List(Of KeyValuePair(Of String, Decimal))
+            If Cartoes > 0 Then Pagamentos.Add(New KeyValuePair(Of String, Decimal)("03", Cartoes))
+            If Venda.Preco_Final_Somado > Cartoes Then Pagamentos.Add(New KeyValuePair(Of String, Decimal)("01", Venda.Preco_Final_Somado - Cartoes))
+            Dim XML = Montar_XML_CFe(Venda, Itens, Function(I) If(Dados.ContainsKey(I), Dados(I), Nothing), Ambiente.SAT.CNPJ_Desenvolvedor, CStr(Filial.SAT_Assinatura),
+                                     Ambiente.Caixa_Atual.Codigo, CStr(Filial.CNPJ), CStr(Filial.IE), Pagamentos)
+            Dim Parte = If(Dispositivo.Enviar_Dados_Venda(Dispositivo.Controlador_Parametros_SAT.Codigo_Ativacao, XML), "").Split("|"c)
+            Dim Valor = Function(I As Integer) If(Parte.Length > I, Parte(I), "")
+            ' 06000: CF-e issued.
+            Retorno_SAT = New Retorno With {.Codigo = Valor(1), .Mensagem = Valor(3), .houveErro = Valor(1) <> "06000",
+                                            .Valor_CFe = Decimal.Parse(If(Valor(9) = "", "0", Valor(9)), Globalization.CultureInfo.InvariantCulture)}
+            If Retorno_SAT.houveErro Then Throw New InvalidOperationException("O SAT não emitiu o CF-e: " & Valor(1) & " - " & Valor(3))
+            Dim CFe = Text.Encoding.UTF8.GetString(Convert.FromBase64String(Valor(6)))
+            Dim No = Function(Nome As String) If(System.Xml.Linq.XDocument.Parse(CFe).Descendants().FirstOrDefault(Function(E) E.Name.LocalName = Nome)?.Value, "")
+            Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+                Contexto.Set(Of Movimento_Documentos_Fiscais)().Add(New Movimento_Documentos_Fiscais With {
+                    .Ordem_Movimento = Venda.Ordem, .Modelo = "59", .Numero = No("nCFe"), .Serie = No("nserieSAT"),
+                    .Chave_Acesso = Valor(8).Replace("CFe", ""), .XML_Autorizacao = CFe, .Data_Emissao = Date.Now})
+                Contexto.SaveChanges()
+            End Using
+            Mensagem = Valor(3)
+            If Retorno_SAT.Valor_CFe <> Venda.Preco_Final_Somado Then RaiseEvent SAT_Ocorreu_Diferenca()
+        Catch ex As Exception
+            If Not Retorno_SAT.houveErro Then Retorno_SAT = New Retorno With {.Mensagem = ex.Message, .houveErro = True}
+            Mensagem = ex.Message
+            Throw
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The CF-e of a sale as the SAT takes it (input data, layout 0.08): the software house and its signature, the
+    ''' register, the issuer, the consumer's CPF or CNPJ when given, one det per item (code, name, NCM, CFOP, unit,
+    ''' quantity, unit price, discount; ICMS of its CST/CSOSN with the item's rate, PIS and COFINS of their CST at the
+    ''' tax class's rates, each the item's else its class's) and the payments (form code and value).
+    ''' </summary>
+    Public Shared Function Montar_XML_CFe(Venda As Movimento, Itens As IEnumerable(Of View_Movimento_Prod_Serv),
+                                          Dados_Itens As Func(Of View_Movimento_Prod_Serv, Classe_Movimento_NFe.Dados_Fiscais_Item),
+                                          CNPJ_Software_House As String, Assinatura_AC As String, Numero_Caixa As String, CNPJ_Emitente As String, IE_Emitente As String,
+                                          Pagamentos As IEnumerable(Of KeyValuePair(Of String, Decimal))) As String
+        Dim Cultura = Globalization.CultureInfo.InvariantCulture
+        Dim Digitos = Function(Texto As String) JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(If(Texto, ""))
+        Dim Texto2 = Function(V As Decimal) Math.Round(V, 2, MidpointRounding.AwayFromZero).ToString("0.00", Cultura)
+        Dim Texto4 = Function(V As Decimal) V.ToString("0.00##", Cultura)
+        Dim Destinatario As New XElement("dest")
+        Dim Documento = Digitos(Venda.NFCE_Cupom_Documento_Cliente)
+        If Documento <> "" Then Destinatario.Add(New XElement(If(Documento.Length = 14, "CNPJ", "CPF"), Documento))
+        Dim Info As New XElement("infCFe", New XAttribute("versaoDadosEnt", "0.08"),
+            New XElement("ide", New XElement("CNPJ", Digitos(CNPJ_Software_House)), New XElement("signAC", If(Assinatura_AC, "")),
+                         New XElement("numeroCaixa", CInt(Val(Numero_Caixa)).ToString("000"))),
+            New XElement("emit", New XElement("CNPJ", Digitos(CNPJ_Emitente)), New XElement("IE", Digitos(IE_Emitente)), New XElement("indRatISSQN", "N")),
+            Destinatario)
+        Dim Numero_Item As Integer = 0
+        For Each Item In Itens
+            Numero_Item += 1
+            Dim Dados = If(Dados_Itens Is Nothing, Nothing, Dados_Itens(Item))
+            If Dados Is Nothing Then Dados = New Classe_Movimento_NFe.Dados_Fiscais_Item
+            Dim Classe = Dados.Classe_Imposto
+            Dim Produto As New XElement("prod", New XElement("cProd", Item.Codigo), New XElement("xProd", Item.Nome))
+            If Dados.NCM <> "" Then Produto.Add(New XElement("NCM", Dados.NCM))
+            Produto.Add(New XElement("CFOP", If(String.IsNullOrEmpty(Item.Codigo_CFOP_Prod_NF), Item.CFOP_NF, Item.Codigo_CFOP_Prod_NF)),
+                        New XElement("uCom", If(Dados.Unidade = "", "UN", Dados.Unidade)), New XElement("qCom", Item.Quantidade.ToString("0.0000", Cultura)),
+                        New XElement("vUnCom", Item.Preco_Unitario.ToString("0.00##", Cultura)), New XElement("indRegra", "A"))
+            If Item.Desconto_Valor > 0 Then Produto.Add(New XElement("vDesc", Texto2(Item.Desconto_Valor)))
+            Dim Valor_Item As Decimal = Math.Round(Item.Quantidade * Item.Preco_Unitario, 2, MidpointRounding.AwayFromZero) - Item.Desconto_Valor
+
+            Dim CST As String = If(String.IsNullOrWhiteSpace(Item.ICMS_CST_CSOSN), If(Classe Is Nothing, "", If(Classe.ICMS_CST_CSOSN, "")), Item.ICMS_CST_CSOSN).Trim()
+            If CST = "" Then Throw New InvalidOperationException("O item " & Item.Codigo & " não tem CST/CSOSN de ICMS.")
+            Dim ICMS As XElement
+            If CST.Length = 3 Then
+                ICMS = New XElement(If(CST = "900", "ICMSSN900", "ICMSSN102"), New XElement("Orig", Item.Origem_Mercadoria), New XElement("CSOSN", CST))
+                If CST = "900" Then ICMS.Add(New XElement("pICMS", Texto4(Item.ICMS_Normal_Percentual)))
+            ElseIf {"00", "20", "90"}.Contains(CST) Then
+                ICMS = New XElement("ICMS00", New XElement("Orig", Item.Origem_Mercadoria), New XElement("CST", CST), New XElement("pICMS", Texto4(Item.ICMS_Normal_Percentual)))
+            Else
+                ICMS = New XElement("ICMS40", New XElement("Orig", Item.Origem_Mercadoria), New XElement("CST", CST))
+            End If
+            Dim Imposto As New XElement("imposto", New XElement("ICMS", ICMS))
+            Dim CST_PIS_COFINS As String = If(String.IsNullOrWhiteSpace(Item.PIS_COFINS_CST), If(Classe Is Nothing, "", If(Classe.PIS_COFINS_CST, "")), Item.PIS_COFINS_CST).Trim()
+            If CST_PIS_COFINS = "" Then Throw New InvalidOperationException("O item " & Item.Codigo & " não tem CST de PIS/COFINS.")
+            For Each Tributo In {"PIS", "COFINS"}
+                Dim Percentual As Decimal = If(Classe Is Nothing, 0D, If(Tributo = "PIS", Classe.PIS_Percentual_Norm, Classe.COFINS_Percentual_Norm))
+                Dim Grupo As XElement
+                If {"04", "05", "06", "07", "08", "09"}.Contains(CST_PIS_COFINS) Then
+                    Grupo = New XElement(Tributo & "NT", New XElement("CST", CST_PIS_COFINS))
+                ElseIf CST_PIS_COFINS = "49" Then
+                    Grupo = New XElement(Tributo & "SN", New XElement("CST", CST_PIS_COFINS))
+                Else
+                    Grupo = New XElement(Tributo & If({"01", "02"}.Contains(CST_PIS_COFINS), "Aliq", "Outr"), New XElement("CST", CST_PIS_COFINS),
+                                         New XElement("vBC", Texto2(Valor_Item)), New XElement("p" & Tributo, (Percentual / 100D).ToString("0.0000", Cultura)))
+                End If
+                Imposto.Add(New XElement(Tributo, Grupo))
+            Next
+            Info.Add(New XElement("det", New XAttribute("nItem", Numero_Item), Produto, Imposto))
+        Next
+        If Numero_Item = 0 Then Throw New InvalidOperationException("A venda não tem itens.")
+        Info.Add(New XElement("total"), New XElement("pgto", Pagamentos.Select(Function(P) New XElement("MP", New XElement("cMP", P.Key), New XElement("vMP", Texto2(P.Value))))))
+        Return New XElement("CFe", Info).ToString(SaveOptions.DisableFormatting)
     End Function
 
     ''' <summary>Cancels the sale's CF-e in the device.</summary>

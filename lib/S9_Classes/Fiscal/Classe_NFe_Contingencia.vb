@@ -77,6 +77,27 @@ Public Class Classe_NFe_Contingencia
         Linha.Justificativa = Texto
     End Sub
 
+    ''' <summary>
+    ''' The notice of the branch's issuing modes that are not normal, one line per document (NF-e, NFC-e) with its mode;
+    ''' empty when both issue normally.
+    ''' </summary>
+    Public Shared Function Aviso_Contingencia(Tipo_Emissao_NFe As Integer, Tipo_Emissao_NFCe As Integer) As String
+        Dim Nome = Function(Tipo As Integer) As String
+                       Select Case Tipo
+                           Case NFe_Tipo_Emissao.Contingencia_FormularioSeguranca : Return "contingência FS (Formulário de Segurança)"
+                           Case NFe_Tipo_Emissao.Contigencia_FS_DA : Return "contingência FS-DA (Formulário de Segurança)"
+                           Case NFe_Tipo_Emissao.SVC_AN : Return "contingência SVC-AN (Sefaz Virtual Nacional)"
+                           Case NFe_Tipo_Emissao.SVC_RS : Return "contingência SVC-RS (Sefaz Virtual RS)"
+                           Case NFe_Tipo_Emissao.Contingencia_OffLine : Return "contingência offline"
+                           Case Else : Return "contingência (tipo de emissão " & Tipo & ")"
+                       End Select
+                   End Function
+        Dim Linhas As New List(Of String)
+        If Tipo_Emissao_NFe > 0 AndAlso Tipo_Emissao_NFe <> NFe_Tipo_Emissao.Normal Then Linhas.Add("NF-e em " & Nome(Tipo_Emissao_NFe))
+        If Tipo_Emissao_NFCe > 0 AndAlso Tipo_Emissao_NFCe <> NFe_Tipo_Emissao.Normal Then Linhas.Add("NFC-e em " & Nome(Tipo_Emissao_NFCe))
+        Return String.Join(Environment.NewLine, Linhas)
+    End Function
+
     ''' <summary>The mode in force for the document in the current branch: the latest change, or normal issuing.</summary>
     Public Shared Function Tipo_Emissao_Atual(Identificacao_Documento As Identificacao_Documento) As NFe_Tipo_Emissao
         Dim Modelo As String = Modelo_Documento(Identificacao_Documento)

@@ -9,7 +9,8 @@ Imports S9_Classe_Dados
 ''' (Servico_NFe_SEFAZ.Distribuicao_DFe) for the documents of the branch's CNPJ and keeps each note received;
 ''' Download_NFe asks the whole note of the current one by its key. A request the SEFAZ does not answer returns its
 ''' message and changes nothing. Buscar_Registros lists the notes kept, Localizar_Registro reads one and
-''' Exportar_XML_NFe writes a downloaded note's XML to a file. Controlador_Eventos holds its manifestation.
+''' Exportar_XML_NFe writes a downloaded note's XML to a file. Controlador_Eventos holds its manifestation, which
+''' Enviar_Manifestacao sends.
 ''' </summary>
 Public Class Classe_NFe_Destinadas_Notas
     Inherits S9Classe_Dados(Of NFe_Destinadas_Notas)
@@ -132,6 +133,30 @@ Public Class Classe_NFe_Destinadas_Notas
         Dim Arquivo = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), Item.Chave_NFe & "-nfe.xml")
         Await Task.Run(Sub() File.WriteAllText(Arquivo, Descompactar(Item.NFe_Zip)))
         Return "XML exportado em " & Arquivo & "."
+    End Function
+
+    ''' <summary>
+    ''' Sends the manifestation event built for the current note (Controlador_Eventos.Linha.Xml_Evento) to the SEFAZ and
+    ''' keeps its answer (Xml_Retorno); registered (cStat 135 or 136) the event is written. Returns what the SEFAZ
+    ''' answered, or why it could not be reached.
+    ''' </summary>
+    Public Async Function Enviar_Manifestacao() As Task(Of String)
+        Dim Evento = Controlador_Eventos.Linha
+        If Evento Is Nothing OrElse String.IsNullOrEmpty(Evento.Xml_Evento) Then Return "Gere o evento da manifestação antes de enviá-lo."
+        Dim Filial = Ambiente.Filial_Atual.Instancia
+        Dim UF As String = CStr(Filial.UF)
+        Dim Producao As Boolean = CBool(Filial.NFe_Producao)
+        Try
+            Evento.Xml_Retorno = Await Task.Run(Function() New Servico_NFe_SEFAZ().Enviar_Evento(Evento.Xml_Evento, UF, Producao))
+        Catch ex As Exception
+            Return ex.Message
+        End Try
+        Dim N As XNamespace = Classe_Movimento_NFe.Namespace_NFe
+        Dim Resposta = XDocument.Parse(Evento.Xml_Retorno)
+        Dim Valor = Function(Nome As String) If(Resposta.Descendants(N + "retEvento").Descendants(N + Nome).Select(Function(E) E.Value).FirstOrDefault(), "")
+        If Valor("cStat") <> "135" AndAlso Valor("cStat") <> "136" Then Return "A SEFAZ não registrou a manifestação: " & Valor("cStat") & " - " & Valor("xMotivo")
+        Await Task.Run(Sub() Controlador_Eventos.Gravar_Linha())
+        Return "Manifestação registrada: " & Valor("xMotivo")
     End Function
 
 End Class

@@ -33,8 +33,8 @@ Public Class Dispositivo_SAT
         Throw New InvalidOperationException(SEM_SAT)
     End Function
 
-    ''' <summary>Sends the CF-e of a sale (XML); returns the device's answer.</summary>
-    Public Function Enviar_Dados_Venda(XML_CFe As String) As String
+    ''' <summary>Sends the CF-e of a sale (XML) with the activation code; returns the device's answer.</summary>
+    Public Function Enviar_Dados_Venda(Codigo_Ativacao As String, XML_CFe As String) As String
         Throw New InvalidOperationException(SEM_SAT)
     End Function
 
@@ -65,6 +65,21 @@ Public Class Dispositivo_SAT
 
     ''' <summary>Asks the device to update its basic software from the tax authority; returns the device's answer.</summary>
     Public Function Atualizar_Software_SAT(Codigo_Ativacao As String) As String
+        Throw New InvalidOperationException(SEM_SAT)
+    End Function
+
+    ''' <summary>Blocks the device (BloquearSAT) with the activation code; returns the device's answer.</summary>
+    Public Function Bloquear_SAT(Codigo_Ativacao As String) As String
+        Throw New InvalidOperationException(SEM_SAT)
+    End Function
+
+    ''' <summary>Unblocks the device (DesbloquearSAT) with the activation code; returns the device's answer.</summary>
+    Public Function Desbloquear_SAT(Codigo_Ativacao As String) As String
+        Throw New InvalidOperationException(SEM_SAT)
+    End Function
+
+    ''' <summary>Asks whether the device is in operation (ConsultarSAT); returns the device's answer.</summary>
+    Public Function Consultar_SAT() As String
         Throw New InvalidOperationException(SEM_SAT)
     End Function
 

@@ -5,8 +5,8 @@
 ''' </summary>
 Public Class Servico_NFSe_Prefeitura
 
-    ''' <summary>Sends a batch with the RPS to the city.</summary>
-    Public Sub Enviar_Lote_RPS(Numero_RPS As Integer, CNPJ_Prestador As String)
+    ''' <summary>Sends a batch with the RPS (its XML) to the city.</summary>
+    Public Sub Enviar_Lote_RPS(XML_Lote As String, Numero_RPS As Integer, CNPJ_Prestador As String)
         Throw New Servico_NFe_SEFAZ.Sem_Comunicacao("NFS-e da prefeitura")
     End Sub
 

@@ -48,8 +48,8 @@ Partial Public Class Classe_Movimento
     End Function
 
     ''' <summary>
-    ''' Issues the sale's CF-e in the SAT device during the card payment, with the checks of a sale sent to the SAT
-    ''' (Classe_Movimento_SAT.Valida_Movimento_SAT), and returns the device's answer as a query answer: cStat 100 when
+    ''' Issues the sale's CF-e in the SAT device during the card payment (Classe_Movimento_SAT.Enviar, with the checks of a
+    ''' sale sent to the SAT), and returns the device's answer as a query answer: cStat 100 when
     ''' issued, else the reason. The arguments are those of TEF_Enviar_NFCe.
     ''' </summary>
     Public Async Function TEF_Enviar_SAT(Descrever_Comprovante As Boolean, Optional Tentativas As Integer = 1, Optional Intervalo_Segundos As Integer = 0,
@@ -62,13 +62,10 @@ Partial Public Class Classe_Movimento
         For Tentativa = 1 To Math.Max(1, Tentativas)
             If Tentativa > 1 AndAlso Intervalo_Segundos > 0 Then Await Task.Delay(Intervalo_Segundos * 1000)
             Try
-                Classe_Movimento_SAT.Valida_Movimento_SAT(Me, True)
-                Dim Resposta = Await Task.Run(Function() New Dispositivo_SAT().Enviar_Dados_Venda(Linha.Ordem.ToString()))
-                Sat.Retorno_SAT = New Classe_Movimento_SAT.Retorno With {.Mensagem = If(Resposta, "")}
-                Return New Classe_Movimento_NFe.Retorno_Consulta_Situacao With {.cStat = 100, .xMotivo = If(Resposta, "")}
+                Await Task.Run(Sub() Sat.Enviar())
+                Return New Classe_Movimento_NFe.Retorno_Consulta_Situacao With {.cStat = 100, .xMotivo = Sat.Retorno_SAT.Mensagem}
             Catch ex As Exception
                 Motivo = ex.Message
-                Sat.Retorno_SAT = New Classe_Movimento_SAT.Retorno With {.Mensagem = Motivo, .houveErro = True}
             End Try
         Next
         Return New Classe_Movimento_NFe.Retorno_Consulta_Situacao With {.xMotivo = Motivo}
