@@ -125,7 +125,7 @@ Public Class Tela_Enviar_SAT
 
         Dim Erro As String = ""
         Try
-            Await Task.Run(Sub() Controlador.Enviar())
+            Await Controlador.Enviar()
         Catch ex As Exception
             Erro = ex.Message
         End Try

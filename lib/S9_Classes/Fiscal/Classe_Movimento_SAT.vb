@@ -95,9 +95,9 @@ Public Class Classe_Movimento_SAT
     ''' Sends the sale to the SAT (Valida_Movimento_SAT first): its CF-e is built from the sale (Montar_XML_CFe) and sent
     ''' through the branch's device; issued (code 06000) the CF-e is written as the sale's fiscal document (model 59) and
     ''' SAT_Ocorreu_Diferenca is raised when its total differs from the sale's. Any other answer, or the device's failure,
-    ''' is kept in Retorno_SAT and thrown.
+    ''' is kept in Retorno_SAT and thrown. The sale is read on the caller's thread; only the device is waited for apart.
     ''' </summary>
-    Public Sub Enviar()
+    Public Async Function Enviar() As Threading.Tasks.Task
         Retorno_SAT = New Retorno
         Try
             Valida_Movimento_SAT(Controlador_Movimento, True)
@@ -117,7 +117,8 @@ Public Class Classe_Movimento_SAT
             If Venda.Preco_Final_Somado > Cartoes Then Pagamentos.Add(New KeyValuePair(Of String, Decimal)("01", Venda.Preco_Final_Somado - Cartoes))
             Dim XML = Montar_XML_CFe(Venda, Itens, Function(I) If(Dados.ContainsKey(I), Dados(I), Nothing), Ambiente.SAT.CNPJ_Desenvolvedor, CStr(Filial.SAT_Assinatura),
                                      Ambiente.Caixa_Atual.Codigo, CStr(Filial.CNPJ), CStr(Filial.IE), Pagamentos)
-            Dim Parte = If(Dispositivo.Enviar_Dados_Venda(Dispositivo.Controlador_Parametros_SAT.Codigo_Ativacao, XML), "").Split("|"c)
+            Dim Codigo_Ativacao As String = Dispositivo.Controlador_Parametros_SAT.Codigo_Ativacao
+            Dim Parte = If(Await Threading.Tasks.Task.Run(Function() Dispositivo.Enviar_Dados_Venda(Codigo_Ativacao, XML)), "").Split("|"c)
             Dim Valor = Function(I As Integer) If(Parte.Length > I, Parte(I), "")
             ' 06000: CF-e issued.
             Retorno_SAT = New Retorno With {.Codigo = Valor(1), .Mensagem = Valor(3), .houveErro = Valor(1) <> "06000",
@@ -138,7 +139,7 @@ Public Class Classe_Movimento_SAT
             Mensagem = ex.Message
             Throw
         End Try
-    End Sub
+    End Function
 
     ''' <summary>
     ''' The CF-e of a sale as the SAT takes it (input data, layout 0.08): the software house and its signature, the

@@ -62,7 +62,7 @@ Partial Public Class Classe_Movimento
         For Tentativa = 1 To Math.Max(1, Tentativas)
             If Tentativa > 1 AndAlso Intervalo_Segundos > 0 Then Await Task.Delay(Intervalo_Segundos * 1000)
             Try
-                Await Task.Run(Sub() Sat.Enviar())
+                Await Sat.Enviar()
                 Return New Classe_Movimento_NFe.Retorno_Consulta_Situacao With {.cStat = 100, .xMotivo = Sat.Retorno_SAT.Mensagem}
             Catch ex As Exception
                 Motivo = ex.Message
