@@ -396,5 +396,203 @@ Public Module Modulo_Movimento_Saida
         Relatorio.Abrir(Contas, Rel, False, Nothing, Nothing, "Faturas", False)
     End Sub
 
+#Region "Fiscal documents' menu entries"
+
+    ''' <summary>Shows the message on the screen, the focus going back to its current tab.</summary>
+    Private Sub Avisar(Tela As Object, Mensagem As String, Optional Titulo As String = "Atenção")
+        Tela.Exibir_Dialogo(Titulo, Mensagem, Tela.Retorna_Objeto_Foco_Aba_Atual(), False, Nothing)
+    End Sub
+
+    ''' <summary>Whether the screen's movement is written; otherwise the screen asks to find or write one.</summary>
+    Private Function Movimento_Gravado(Tela As Object, Controlador_Movimento As Classe_Movimento) As Boolean
+        If Controlador_Movimento.Linha.Ordem <> 0 Then Return True
+        Avisar(Tela, "Encontre ou grave uma " & Controlador_Movimento.Entrada_Saida & ".")
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' Writes the XML (Tipo) of the movement's NF-e or NFC-e (Identificacao) into the folder the user picks; the
+    ''' cancellation and correction-letter ones are refused offline, and an NF-e must have been issued here.
+    ''' </summary>
+    Public Sub Exportar_XML_Nota(Tela As Object, Controlador_Movimento As Classe_Movimento, Identificacao As Enumerador.Movimento.Identificacao_Documento, Tipo As Enumerador.Movimento.NFe.Tipo_XML)
+        Dim NFCe As Boolean = Identificacao = Enumerador.Movimento.Identificacao_Documento.NFCe
+        If Not Movimento_Gravado(Tela, Controlador_Movimento) Then Exit Sub
+        ' The cancellation and correction-letter exports are refused offline. The support and
+        ' plain distribution exports have no such check.
+        If Ambiente.Banco_Dados.Base_OffLine AndAlso Tipo = Enumerador.Movimento.NFe.Tipo_XML.XML_Distribuicao_Cancelamento Then
+            Avisar(Tela, "Não será possível exportar o XML de uma " & If(NFCe, "NFC-e", "NF-e") & " cancelada quando estiver em modo offline.")
+            Exit Sub
+        ElseIf Ambiente.Banco_Dados.Base_OffLine AndAlso Tipo = Enumerador.Movimento.NFe.Tipo_XML.XML_Distribuicao_Carta_Correcao Then
+            Avisar(Tela, "Não será possível exportar o XML da carta de correção de uma NF-e quando estiver em modo offline.")
+            Exit Sub
+        End If
+
+        Try
+            ' Pesquisar reloads the fiscal documents of the current sale before the check, so the
+            ' check never uses a previous sale's documents.
+            Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
+            Dim Nota = Controlador_Movimento.Controlador_Documentos_Fiscais.Resumo_Documento(Classe_Movimento_Documentos_Fiscais.Modelo_De(Identificacao))
+            ' An NF-e (model 55) is exported only when the summary's Tipo_Documento is "P" (issued here).
+            If Nota Is Nothing OrElse (Not NFCe AndAlso Nota.Tipo_Documento <> "P") Then
+                Tela.Exibir_Dialogo("Atenção", If(NFCe, "NFCe", "NFe") & " não emitida.", Nothing, False, Nothing)
+                Exit Sub
+            End If
+            Dim M_NFe As New Classe_Movimento_NFe(Controlador_Movimento, Identificacao)
+            M_NFe.Exporta_XML(Tipo)
+            Tela.Exibir_Dialogo("Atenção", "Arquivo Exportado", Nothing, False, Nothing)
+        Catch ex As Exception
+            Tela.Exibir_Dialogo("Atenção", ex.Message, Nothing, False, Nothing)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Cancels the movement's NFC-e as the NF-e is cancelled: a written movement, online and out of offline
+    ''' contingency, the screen's permission check (Verificar_Permissao, which throws to refuse), an NFC-e (model 65)
+    ''' issued and authorised; then the cancellation screen on the fiscal documents' events controller.
+    ''' </summary>
+    Public Sub Cancelar_NFCe(Tela As Object, Controlador_Movimento As Classe_Movimento, Verificar_Permissao As Action)
+        If Not Movimento_Gravado(Tela, Controlador_Movimento) Then Exit Sub
+        If Ambiente.Banco_Dados.Base_OffLine Then
+            Avisar(Tela, "Não será possível cancelar uma NFC-e quando estiver em modo offline.")
+            Exit Sub
+        End If
+        If Ambiente.Filial_Atual.Instancia.NFCe_Tipo_Emissao = Enumerador.Movimento.NFe.NFe_Tipo_Emissao.Contingencia_OffLine Then
+            Avisar(Tela, "Não é possível cancelar uma NFC-e em Contigência Offline.")
+            Exit Sub
+        End If
+        Try
+            Dim Documentos = Controlador_Movimento.Controlador_Documentos_Fiscais
+            Documentos.Pesquisar(Controlador_Movimento.Linha.Ordem)
+            Verificar_Permissao()
+            If Not Documentos.Tem_Documento("65") Then
+                Tela.Exibir_Dialogo("Atenção", "NFCe não emitida.", Nothing, False, Nothing)
+                Exit Sub
+            End If
+            If String.IsNullOrEmpty(Documentos.Resumo_Documento("65").Protocolo_Autorizacao) Then
+                Tela.Exibir_Dialogo("Atenção", "Não é possível cancelar uma NFCe não autorizada.", Nothing, False, Nothing)
+                Exit Sub
+            End If
+            Documentos.Controlador_NFe_Eventos.Tipo_Evento = Enumerador.Movimento.NFe.Tipo_Evento.Cancelamento
+            Documentos.Controlador_NFe_Eventos.Controlador_Movimento = Controlador_Movimento
+            Dim Tela_Cancelar As New Tela_Cancelar_NFe(Controlador_Movimento, Tela.Tela_Raiz, Tela.Tela_Em_Si, Enumerador.Movimento.NFe.Tipo_Evento.Cancelamento)
+            S9_Funcoes.Modulo_Animacoes.Exibir_Tela(Tela_Cancelar, Tela.Tela_Raiz, Tela.Tela_Em_Si, True, 300, 0, True,
+                                                    Sub() Documentos.Controlador_NFe_Eventos.Encontra_NFe(Enumerador.Movimento.Identificacao_Documento.NFCe), Nothing, True, Nothing)
+        Catch ex As Exception
+            Tela.Exibir_Dialogo("Atenção", ex.Message, Nothing, False, Nothing)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The movement's CF-e (model 59) when it was issued with an access key; otherwise the screen tells why there is
+    ''' none and Nothing is returned.
+    ''' </summary>
+    Public Function CFe_Emitido(Tela As Object, Controlador_Movimento As Classe_Movimento) As Movimento_Documentos_Fiscais
+        If Not Movimento_Gravado(Tela, Controlador_Movimento) Then Return Nothing
+        Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
+        Dim CFe = Controlador_Movimento.Controlador_Documentos_Fiscais.Resumo_Documento("59")
+        If CFe Is Nothing OrElse String.IsNullOrEmpty(CFe.Chave_Acesso) Then
+            Avisar(Tela, "SAT não emitido.")
+            Return Nothing
+        End If
+        Return CFe
+    End Function
+
+    ''' <summary>Cancels the movement's CF-e in the SAT device after the user confirms; a cancelled one is refused.</summary>
+    Public Sub Cancelar_SAT(Tela As Object, Controlador_Movimento As Classe_Movimento)
+        If Ambiente.Banco_Dados.Base_OffLine Then
+            Avisar(Tela, "Não será possível cancelar o SAT quando estiver em modo offline.")
+            Exit Sub
+        End If
+        Try
+            Dim CFe = CFe_Emitido(Tela, Controlador_Movimento)
+            If CFe Is Nothing Then Exit Sub
+            If CFe.Documento_Cancelado Then
+                Avisar(Tela, "Este CF-e já foi cancelado.")
+                Exit Sub
+            End If
+            If S9_Funcoes.Dialogo_Modal.Mostrar("Atenção", "Deseja cancelar o CF-e " & CFe.Numero & "?", Tela.Retorna_Objeto_Foco_Aba_Atual(),
+                                                New String() {"Sim", "Não"}, New String() {"Estilo_Botao_Apagar", "Estilo_Botao_Busca"}, False, "Não",
+                                                S9_Funcoes.Tamanhos_Dialogo_Modal.Normal) <> "Sim" Then Exit Sub
+            Controlador_Movimento.Controlador_Movimento_SAT.Cancelar()
+            Tela.Grava_Log_V2(Util.Log.Enum.Acao_INTERMEDIARIO.Outras_Funcionalidades, "Cancelou o CF-e " & CFe.Numero, True, True)
+            Avisar(Tela, "CF-e cancelado.")
+        Catch ex As Exception
+            Avisar(Tela, ex.Message)
+        End Try
+    End Sub
+
+    ''' <summary>Shows the movement's CF-e: its access key, issue date, whether it was cancelled and the device's last answer.</summary>
+    Public Sub Consultar_SAT(Tela As Object, Controlador_Movimento As Classe_Movimento)
+        Dim CFe = CFe_Emitido(Tela, Controlador_Movimento)
+        If CFe Is Nothing Then Exit Sub
+        Dim Retorno = Controlador_Movimento.Controlador_Movimento_SAT.Retorno_SAT
+        Avisar(Tela, "CF-e " & CFe.Numero & If(CFe.Documento_Cancelado, " (cancelado)", "") & vbCrLf &
+                     "Chave: " & CFe.Chave_Acesso & vbCrLf &
+                     "Emissão: " & If(CFe.Data_Emissao.HasValue, CFe.Data_Emissao.Value.ToString("dd/MM/yyyy HH:mm:ss"), "") &
+                     If(Retorno.Codigo <> "", vbCrLf & "Retorno do SAT: " & Retorno.Codigo & " - " & Retorno.Mensagem, ""), "Consultar SAT")
+        Tela.Grava_Log_V2(Util.Log.Enum.Acao_INTERMEDIARIO.IMPRESSAO_VISUALIZACAO, "Consultou SAT")
+    End Sub
+
+    ''' <summary>
+    ''' The consumer's data of the CF-e may be edited (as before a sale is sent) while the CF-e was not authorised yet;
+    ''' otherwise the screen says so.
+    ''' </summary>
+    Public Function Permite_Dados_Cliente_SAT(Tela As Object, Controlador_Movimento As Classe_Movimento) As Boolean
+        If Controlador_Movimento.Linha.Ordem = 0 Then Return True
+        Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
+        Dim CFe = Controlador_Movimento.Controlador_Documentos_Fiscais.Resumo_Documento("59")
+        If CFe IsNot Nothing AndAlso Not String.IsNullOrEmpty(CFe.Chave_Acesso) Then
+            Avisar(Tela, "SAT já foi autorizado.")
+            Return False
+        End If
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Writes the CF-e kept with the movement's fiscal documents into a folder the user picks (AD, or ADC for the
+    ''' cancellation, and the access key, as the SAT names them); the cancellation one only for a cancelled CF-e and,
+    ''' as for the NFC-e, not offline.
+    ''' </summary>
+    Public Sub Exportar_XML_SAT(Tela As Object, Controlador_Movimento As Classe_Movimento, Cancelamento As Boolean)
+        If Cancelamento AndAlso Controlador_Movimento.Linha.Ordem <> 0 AndAlso Ambiente.Banco_Dados.Base_OffLine Then
+            Avisar(Tela, "Não será possível exportar o XML de um SAT cancelado quando estiver em modo offline.")
+            Exit Sub
+        End If
+        Try
+            Dim CFe = CFe_Emitido(Tela, Controlador_Movimento)
+            If CFe Is Nothing Then Exit Sub
+            If Cancelamento AndAlso Not CFe.Documento_Cancelado Then
+                Avisar(Tela, "Este CF-e não foi cancelado.")
+                Exit Sub
+            End If
+            If String.IsNullOrEmpty(CFe.XML_Autorizacao) Then
+                Avisar(Tela, "O XML deste CF-e não foi gravado.")
+                Exit Sub
+            End If
+            Dim Popup As New System.Windows.Forms.FolderBrowserDialog With {.Description = "Pasta onde gravar o XML"}
+            If Popup.ShowDialog = System.Windows.Forms.DialogResult.Cancel OrElse Popup.SelectedPath = String.Empty Then Exit Sub
+            Dim Arquivo As String = IO.Path.Combine(Popup.SelectedPath, If(Cancelamento, "ADC", "AD") & CFe.Chave_Acesso & ".xml")
+            IO.File.WriteAllText(Arquivo, CFe.XML_Autorizacao, Text.Encoding.UTF8)
+            Tela.Exibir_Dialogo("Atenção", "Arquivo Exportado", Nothing, False, Nothing)
+        Catch ex As Exception
+            Tela.Exibir_Dialogo("Atenção", ex.Message, Nothing, False, Nothing)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Opens the movement's SAT screen (made by Instanciar, the screen's own) over the screen, as the SAT entry does,
+    ''' for its extract printing and e-mail; Nothing when the movement is not written.
+    ''' </summary>
+    Public Function Exibir_Tela_SAT(Tela As Object, Controlador_Movimento As Classe_Movimento, Instanciar As Func(Of Grid, Grid, Tela_Enviar_SAT)) As Tela_Enviar_SAT
+        If Not Movimento_Gravado(Tela, Controlador_Movimento) Then Return Nothing
+        Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
+        Dim Movimento_SAT As Tela_Enviar_SAT = Instanciar(Tela.Tela_Raiz, Tela.Tela_Em_Si)
+        Movimento_SAT.Controlador = Controlador_Movimento.Controlador_Movimento_SAT
+        S9_Funcoes.Modulo_Animacoes.Exibir_Tela(Movimento_SAT, Tela.Tela_Raiz, Tela.Tela_Em_Si)
+        Return Movimento_SAT
+    End Function
+
+#End Region
+
 
 End Module

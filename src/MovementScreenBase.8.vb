@@ -217,7 +217,7 @@ Partial Public MustInherit Class MovementScreenBase
 
     End Sub
 #Region "Eventos B_NFCe's"
-    Private Sub B_NFCe_Email_MouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles B_NFCe_Email.MouseUp
+    Private Sub B_NFCe_Email_MouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles B_NFCe_Email.MouseUp, B_NFCe_Danfe_Enviar_Email.MouseUp
         Me.Enviar_Email_NFe_NFce(Enumerador.Movimento.Identificacao_Documento.NFCe)
     End Sub
 
@@ -227,7 +227,8 @@ Partial Public MustInherit Class MovementScreenBase
     Public Sub Chamar_Enviar_NFCe() Implements ITela_Movimento.Enviar_NFCe
         Me.B_NFCe_MouseUp()
     End Sub
-    Private Sub B_NFCe_Danfe_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles B_NFCe_Danfe.MouseUp
+    ''' <summary>The DANFE of the movement's NFC-e (model 65); what stops it is shown.</summary>
+    Public Overridable Sub B_NFCe_Danfe_MouseUp() Handles B_NFCe_Danfe.MouseUp
         Me.Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Me.Controlador_Movimento.Linha.Ordem)
 
         If Controlador_Movimento.Controlador_Documentos_Fiscais.Tem_Documento("65") = False OrElse Controlador_Movimento.Controlador_Documentos_Fiscais.Resumo_Documento("65").Tipo_Documento = "T" Then
@@ -411,6 +412,44 @@ Partial Public MustInherit Class MovementScreenBase
             Exibir_Dialogo("Atenção", ex.Message)
         End Try
     End Sub
+
+#Region "Fiscal menu entries shared with the checkout"
+    ''' <summary>
+    ''' The NF-e and NFC-e XML exports and the NFC-e cancellation are the sale screens' shared routines
+    ''' (Modulo_Movimento_Saida), as on the checkout.
+    ''' </summary>
+    Private Sub B_NFe_Exportar_XML_Suporte_MouseUp() Handles B_NFe_Exportar_XML_Suporte.MouseUp
+        Modulo_Movimento_Saida.Exportar_XML_Nota(Me, Controlador_Movimento, Enumerador.Movimento.Identificacao_Documento.NFe, Enumerador.Movimento.NFe.Tipo_XML.XML_Suporte)
+    End Sub
+
+    Private Sub B_NFe_Exportar_XML_Distribuicao_MouseUp() Handles B_NFe_Exportar_XML_Distribuicao.MouseUp
+        Modulo_Movimento_Saida.Exportar_XML_Nota(Me, Controlador_Movimento, Enumerador.Movimento.Identificacao_Documento.NFe, Enumerador.Movimento.NFe.Tipo_XML.XML_Distribuicao)
+    End Sub
+
+    Private Sub B_NFe_Exportar_XML_Distribuicao_Cancelamento_MouseUp() Handles B_NFe_Exportar_XML_Distribuicao_Cancelamento.MouseUp
+        Modulo_Movimento_Saida.Exportar_XML_Nota(Me, Controlador_Movimento, Enumerador.Movimento.Identificacao_Documento.NFe, Enumerador.Movimento.NFe.Tipo_XML.XML_Distribuicao_Cancelamento)
+    End Sub
+
+    Private Sub B_NFe_Exportar_XML_Distribuicao_Carta_Correcao_MouseUp() Handles B_NFe_Exportar_XML_Distribuicao_Carta_Correcao.MouseUp
+        Modulo_Movimento_Saida.Exportar_XML_Nota(Me, Controlador_Movimento, Enumerador.Movimento.Identificacao_Documento.NFe, Enumerador.Movimento.NFe.Tipo_XML.XML_Distribuicao_Carta_Correcao)
+    End Sub
+
+    Private Sub B_NFCe_Exportar_XML_Suporte_MouseUp() Handles B_NFCe_Exportar_XML_Suporte.MouseUp
+        Modulo_Movimento_Saida.Exportar_XML_Nota(Me, Controlador_Movimento, Enumerador.Movimento.Identificacao_Documento.NFCe, Enumerador.Movimento.NFe.Tipo_XML.XML_Suporte)
+    End Sub
+
+    Private Sub B_NFCe_Exportar_XML_Distribuicao_MouseUp() Handles B_NFCe_Exportar_XML_Distribuicao.MouseUp
+        Modulo_Movimento_Saida.Exportar_XML_Nota(Me, Controlador_Movimento, Enumerador.Movimento.Identificacao_Documento.NFCe, Enumerador.Movimento.NFe.Tipo_XML.XML_Distribuicao)
+    End Sub
+
+    Private Sub B_NFCe_Exportar_XML_Distribuicao_Cancelamento_MouseUp() Handles B_NFCe_Exportar_XML_Distribuicao_Cancelamento.MouseUp
+        Modulo_Movimento_Saida.Exportar_XML_Nota(Me, Controlador_Movimento, Enumerador.Movimento.Identificacao_Documento.NFCe, Enumerador.Movimento.NFe.Tipo_XML.XML_Distribuicao_Cancelamento)
+    End Sub
+
+    Private Sub B_NFCe_Cancelar_MouseUp() Handles B_NFCe_Cancelar.MouseUp
+        Modulo_Movimento_Saida.Cancelar_NFCe(Me, Controlador_Movimento, AddressOf Verificar_Permissao_Cancelar_NFe)
+    End Sub
+#End Region
 
 #End Region
 

@@ -311,6 +311,43 @@ Partial Public MustInherit Class MovementScreenBase
     Public Sub Chamar_Enviar_SAT() Implements ITela_Movimento.Enviar_SAT
         B_SAT_MouseUp()
     End Sub
+
+    ''' <summary>
+    ''' The SAT menu's query, cancel, consumer data, XML exports, extract and e-mail are the sale screens' shared
+    ''' routines (Modulo_Movimento_Saida), as on the checkout.
+    ''' </summary>
+    Private Sub B_SAT_Consultar_MouseUp() Handles B_SAT_Consultar.MouseUp
+        Modulo_Movimento_Saida.Consultar_SAT(Me, Controlador_Movimento)
+    End Sub
+
+    Private Sub B_SAT_Cancelar_MouseUp() Handles B_SAT_Cancelar.MouseUp
+        Modulo_Movimento_Saida.Cancelar_SAT(Me, Controlador_Movimento)
+    End Sub
+
+    Private Sub B_SAT_Exportar_XML_Suporte_MouseUp() Handles B_SAT_Exportar_XML_Suporte.MouseUp, B_SAT_Exportar_XML_Distribuicao.MouseUp
+        Modulo_Movimento_Saida.Exportar_XML_SAT(Me, Controlador_Movimento, False)
+    End Sub
+
+    Private Sub B_SAT_Exportar_XML_Distribuicao_Cancelamento_MouseUp() Handles B_SAT_Exportar_XML_Distribuicao_Cancelamento.MouseUp
+        Modulo_Movimento_Saida.Exportar_XML_SAT(Me, Controlador_Movimento, True)
+    End Sub
+
+    Private Sub B_SAT_Dados_Cliente_MouseUp() Handles B_SAT_Dados_Cliente.MouseUp
+        If Not Modulo_Movimento_Saida.Permite_Dados_Cliente_SAT(Me, Controlador_Movimento) Then Exit Sub
+        If Controlador_Movimento.Controlador_Cli_For.Linha.Cliente_Balcao Then
+            Edita_Cli_Balcao(Sub() Retorna_Objeto_Foco_Aba_Atual()?.Focus())
+        Else
+            Edita_Cli_For(Sub() Retorna_Objeto_Foco_Aba_Atual()?.Focus())
+        End If
+    End Sub
+
+    Private Sub B_SAT_Danfe_MouseUp() Handles B_SAT_Danfe.MouseUp
+        Modulo_Movimento_Saida.Exibir_Tela_SAT(Me, Controlador_Movimento, AddressOf Instancia_Tela_Enviar_SAT)?.Imprimir_Danfe()
+    End Sub
+
+    Private Sub B_SAT_Email_MouseUp() Handles B_SAT_Email.MouseUp
+        Modulo_Movimento_Saida.Exibir_Tela_SAT(Me, Controlador_Movimento, AddressOf Instancia_Tela_Enviar_SAT)?.B_Email_Click()
+    End Sub
 #End Region
 
 #Region "Apagar"

@@ -111,7 +111,7 @@ Partial Public MustInherit Class MovementScreenBase
     ''' in.
     ''' </summary>
     Protected Overridable Function Instancia_Tela_Enviar_NFCe(Container_Raiz As System.Windows.Controls.Grid, Container_Desabiltar As System.Windows.Controls.Grid) As Tela_Enviar_NFe
-        Return New Tela_Enviar_NFe(Container_Raiz, Container_Desabiltar, Identificacao_Documento.Nota_ao_Consumidor)
+        Return New Tela_Enviar_NFe(Container_Raiz, Container_Desabiltar, Identificacao_Documento.NFCe)
     End Function
 
     Protected Overridable Function Instancia_Tela_Enviar_SAT(Container_Raiz As System.Windows.Controls.Grid, Container_Desabiltar As System.Windows.Controls.Grid) As Tela_Enviar_SAT

@@ -174,7 +174,9 @@ Public Partial Class Tela_Enviar_NFe
         B_Danfe_Click()
     End Sub
 
-    Private Async Sub Enviar_XML_Com_Erro_Por_Email()
+    ''' <summary>E-mails the note not authorised, with its error, as the "Enviar erro" routine (Tela_Enviar_NFe.2.vb) does.</summary>
+    Private Sub Enviar_XML_Com_Erro_Por_Email()
+        B_Email_Click(B_Email_Erro, Nothing)
     End Sub
 
     Private Sub B_Email_Erro_Click(sender As Object, e As RoutedEventArgs) Handles B_Email_Erro.Click

@@ -256,30 +256,31 @@ Partial Public MustInherit Class MovementScreenBase
             If String.IsNullOrWhiteSpace(pasta_destino) Then Exit Sub
         End If
 
-        Try
-
-            ' The report is printed in the callback given to the wait indicator's animation. Each
-            ' catch hides that indicator because it has already been shown.
-            Modulo_Animacoes.Exibir_Tela(UC_Espera,
-                                         Me.Tela_Raiz,
-                                         Me.Tela_Em_Si,
-                                         False, 300, 0, True,
-                                         New Animacoes.Opacidade_CallBack(Sub() Modulo_Relatorios.Imprimir_Relatorio_Paginado_v2(Tipos_Relatorio.Movimento,
+        ' The report is printed in the callback given to the wait indicator's animation, where its
+        ' errors are caught; the indicator is hidden once the report opened or failed.
+        Modulo_Animacoes.Exibir_Tela(UC_Espera,
+                                     Me.Tela_Raiz,
+                                     Me.Tela_Em_Si,
+                                     False, 300, 0, True,
+                                     New Animacoes.Opacidade_CallBack(Sub()
+                                                                          Try
+                                                                              Modulo_Relatorios.Imprimir_Relatorio_Paginado_v2(Tipos_Relatorio.Movimento,
                                                                                                                                 Modelo_Impresso,
                                                                                                                                 Tipo_Relatorio,
                                                                                                                                 Ordem_Layout,
                                                                                                                                 False, True,
                                                                                                                                 pasta_destino,
-                                                                                                                                True, Ordem_Movimento:=Controlador_Movimento.Linha.Ordem)))
-        Catch ex As S9_Excecao.Excecoes.Validacao.Lista_Esta_Vazia
-            ' Raised when there is nothing to print for the movement.
-            Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
-            Exibir_Dialogo("Atenção",
-                            "Não é possível realizar a impressão. Selecione um movimento que contenha carnês.")
-        Catch ex As Exception
-            Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
-            Exibir_Dialogo("Atenção", ex.Message, Retorna_Objeto_Foco_Aba_Atual())
-        End Try
+                                                                                                                                True, Ordem_Movimento:=Controlador_Movimento.Linha.Ordem)
+                                                                              Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
+                                                                          Catch ex As S9_Excecao.Excecoes.Validacao.Lista_Esta_Vazia
+                                                                              ' Raised when there is nothing to print for the movement.
+                                                                              Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
+                                                                              Exibir_Dialogo("Atenção", ex.Message)
+                                                                          Catch ex As Exception
+                                                                              Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
+                                                                              Exibir_Dialogo("Atenção", ex.Message, Retorna_Objeto_Foco_Aba_Atual())
+                                                                          End Try
+                                                                      End Sub))
 
     End Sub
 
@@ -398,7 +399,8 @@ Partial Public MustInherit Class MovementScreenBase
     Private Sub Impressao_Carne_Customizada(Ordem_Layout As Int32, Optional Carne_Matricial As Boolean = False)
 
         Dim Tipo_Relatorio As String = Ex_Enumeradores.Ler_Codigo(Financeiro.Pagar_Receber.Saida)
-        Dim Tipo_Conta As String = Ex_Enumeradores.Ler_Codigo(Financeiro.Tipos_Conta.Cheque)
+        ' The booklet prints one copy per account of the booklet kinds the sale's settlement made.
+        Dim Tipos_Conta As List(Of String) = Classe_Financeiro_Contas_Filtros_v2.Codigos_Carne()
         ' The computer's default booklet printer name. If it is blank the user is asked, and a
         ' blank choice cancels without any message.
         Dim Modelo_Impresso As String = S9_Ambiente.Ambiente.Computador_Atual.Impressora_Padrao_Carnes
@@ -409,26 +411,31 @@ Partial Public MustInherit Class MovementScreenBase
 
             If String.IsNullOrWhiteSpace(Modelo_Impresso) Then Exit Sub
         End If
-        Try
-            Modulo_Animacoes.Exibir_Tela(UC_Espera,
-                                         Me.Tela_Raiz,
-                                         Me.Tela_Em_Si,
-                                         False, 300, 0, True,
-                                         New Animacoes.Opacidade_CallBack(Sub() Modulo_Relatorios.Imprimir_Relatorio_Paginado_v2(Tipos_Relatorio.Tipo_Movimento_Financeiro,
+        ' The errors of the printing are raised in the fade-in callback, so they are caught there.
+        Modulo_Animacoes.Exibir_Tela(UC_Espera,
+                                     Me.Tela_Raiz,
+                                     Me.Tela_Em_Si,
+                                     False, 300, 0, True,
+                                     New Animacoes.Opacidade_CallBack(Sub()
+                                                                          Try
+                                                                              Modulo_Relatorios.Imprimir_Relatorio_Paginado_v2(Tipos_Relatorio.Tipo_Movimento_Financeiro,
                                                                                                                                 Modelo_Impresso,
-                                                                                                                                Tipo_Conta,
+                                                                                                                                "",
                                                                                                                                 Ordem_Layout,
-                                                                                                                                False, True, Carne_Matricial, Ordem_Movimento:=Controlador_Movimento.Linha.Ordem)))
-        Catch ex As S9_Excecao.Excecoes.Validacao.Lista_Esta_Vazia
-            ' The wait indicator was already shown, so it is hidden before the message appears.
-            Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
-            Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção",
-                            "Não é possível realizar a impressão. Selecione um movimento que contenha carnês.",
-                            Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, Nothing, Nothing, "", TextAlignment.Center, False, True, False)
-        Catch ex As Exception
-            Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
-            Exibir_Dialogo("Atenção", ex.Message, Retorna_Objeto_Foco_Aba_Atual(), False, Nothing)
-        End Try
+                                                                                                                                False, True, Carne_Matricial, Ordem_Movimento:=Controlador_Movimento.Linha.Ordem,
+                                                                                                                                Tipos_Conta:=Tipos_Conta)
+                                                                              Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
+                                                                          Catch ex As S9_Excecao.Excecoes.Validacao.Lista_Esta_Vazia
+                                                                              ' The wait indicator was already shown, so it is hidden before the message appears.
+                                                                              Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
+                                                                              Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção",
+                                                                                              "Não é possível realizar a impressão. Selecione um movimento que contenha carnês.",
+                                                                                              Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, Nothing, Nothing, "", TextAlignment.Center, False, True, False)
+                                                                          Catch ex As Exception
+                                                                              Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
+                                                                              Exibir_Dialogo("Atenção", ex.Message, Retorna_Objeto_Foco_Aba_Atual(), False, Nothing)
+                                                                          End Try
+                                                                      End Sub))
     End Sub
 
     Public Sub Fatura() Implements ITela_Movimento.Fatura

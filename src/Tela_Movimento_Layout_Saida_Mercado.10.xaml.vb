@@ -534,27 +534,16 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
     ''' <summary>
     ''' The SAT menu's extract and e-mail entries open the sale's SAT screen, as B_SAT does, and run
-    ''' that screen's own extract printing and e-mail sending, with its checks.
+    ''' that screen's own extract printing and e-mail sending, with its checks (the sale screens'
+    ''' shared routine).
     ''' </summary>
     Private Sub B_SAT_Danfe_MouseUp() Handles B_SAT_Danfe.MouseUp
-        Exibir_Tela_SAT()?.Imprimir_Danfe()
+        Modulo_Movimento_Saida.Exibir_Tela_SAT(Me, Controlador_Movimento, AddressOf Instancia_Tela_Enviar_SAT)?.Imprimir_Danfe()
     End Sub
 
     Private Sub B_SAT_Email_MouseUp() Handles B_SAT_Email.MouseUp
-        Exibir_Tela_SAT()?.B_Email_Click()
+        Modulo_Movimento_Saida.Exibir_Tela_SAT(Me, Controlador_Movimento, AddressOf Instancia_Tela_Enviar_SAT)?.B_Email_Click()
     End Sub
-
-    Private Function Exibir_Tela_SAT() As Tela_Enviar_SAT
-        If Controlador_Movimento.Linha.Ordem = 0 Then
-            Exibir_Dialogo("Atenção", "Encontre ou grave uma " & Controlador_Movimento.Entrada_Saida & ".", Retorna_Objeto_Foco_Aba_Atual)
-            Return Nothing
-        End If
-        Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
-        Dim Movimento_SAT As Tela_Enviar_SAT = Instancia_Tela_Enviar_SAT(Tela_Raiz, Tela_Em_Si)
-        Movimento_SAT.Controlador = Controlador_Movimento.Controlador_Movimento_SAT
-        Exibir_Tela(Movimento_SAT, Tela_Raiz, Tela_Em_Si)
-        Return Movimento_SAT
-    End Function
 
     ''' <summary>
     ''' The discount and surcharge panels raise the same event into this one handler.
@@ -639,7 +628,8 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     End Sub
 
     Private Sub Impressao_Carne_Customizada(Ordem_Layout As Int32, Optional Carne_Matricial As Boolean = False)
-        Dim Tipo_Conta As String = Ex_Enumeradores.Ler_Codigo(Enumerador.Financeiro.Tipos_Conta.Cheque)
+        ' One copy per account of the booklet kinds the sale's settlement made.
+        Dim Tipos_Conta As List(Of String) = Classe_Financeiro_Contas_Filtros_v2.Codigos_Carne()
         ' The computer's default booklet printer; if blank the user is asked, and a blank choice
         ' cancels without any message.
         Dim Modelo_Impresso As String = S9_Ambiente.Ambiente.Computador_Atual.Impressora_Padrao_Carnes
@@ -649,19 +639,24 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
             Modelo_Impresso = Relatorio.Mostrar_Tela_Selecionar_Impressora().Nome
             If String.IsNullOrWhiteSpace(Modelo_Impresso) Then Exit Sub
         End If
-        Try
-            Modulo_Animacoes.Exibir_Tela(UC_Espera, Me.Tela_Raiz, Me.Tela_Em_Si, False, 300, 0, True,
-                                         New Animacoes.Opacidade_CallBack(Sub() Modulo_Relatorios.Imprimir_Relatorio_Paginado_v2(Tipos_Relatorio.Tipo_Movimento_Financeiro,
-                                                                                                                                Modelo_Impresso, Tipo_Conta, Ordem_Layout,
-                                                                                                                                False, True, Carne_Matricial)))
-        Catch ex As S9_Excecao.Excecoes.Validacao.Lista_Esta_Vazia
-            ' The wait indicator was already shown, so it is hidden before the message appears.
-            Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
-            ShowNoCarneSelectedDialog()
-        Catch ex As Exception
-            Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
-            Exibir_Dialogo("Atenção", ex.Message, Retorna_Objeto_Foco_Aba_Atual(), False, Nothing)
-        End Try
+        ' The printing runs in the fade-in callback, so its errors are caught there.
+        Modulo_Animacoes.Exibir_Tela(UC_Espera, Me.Tela_Raiz, Me.Tela_Em_Si, False, 300, 0, True,
+                                     New Animacoes.Opacidade_CallBack(Sub()
+                                                                          Try
+                                                                              Modulo_Relatorios.Imprimir_Relatorio_Paginado_v2(Tipos_Relatorio.Tipo_Movimento_Financeiro,
+                                                                                                                                Modelo_Impresso, "", Ordem_Layout,
+                                                                                                                                False, True, Carne_Matricial, Ordem_Movimento:=Controlador_Movimento.Linha.Ordem,
+                                                                                                                                Tipos_Conta:=Tipos_Conta)
+                                                                              Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
+                                                                          Catch ex As S9_Excecao.Excecoes.Validacao.Lista_Esta_Vazia
+                                                                              ' The wait indicator was already shown, so it is hidden before the message appears.
+                                                                              Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
+                                                                              ShowNoCarneSelectedDialog()
+                                                                          Catch ex As Exception
+                                                                              Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
+                                                                              Exibir_Dialogo("Atenção", ex.Message, Retorna_Objeto_Foco_Aba_Atual(), False, Nothing)
+                                                                          End Try
+                                                                      End Sub))
     End Sub
 
     ''' <summary>
@@ -1241,17 +1236,22 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
             pasta_destino = Relatorio.Mostrar_Tela_Selecionar_Impressora.Nome
             If String.IsNullOrWhiteSpace(pasta_destino) Then Exit Sub
         End If
-        Try
-            Modulo_Animacoes.Exibir_Tela(UC_Espera, Tela_Raiz, Tela_Em_Si, False, 300, 0, True,
-                                         New Animacoes.Opacidade_CallBack(Sub() Modulo_Relatorios.Imprimir_Relatorio_Paginado_v2(Tipos_Relatorio.Movimento, -1, "", Ordem_Layout,
-                                                                                                                                False, True, pasta_destino, True)))
-        Catch ex As S9_Excecao.Excecoes.Validacao.Lista_Esta_Vazia
-            Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
-            Exibir_Dialogo("Atenção", "Não é possível realizar a impressão. Selecione um movimento que contenha carnês.")
-        Catch ex As Exception
-            Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
-            Exibir_Dialogo("Atenção", ex.Message, Retorna_Objeto_Foco_Aba_Atual())
-        End Try
+        ' The sale's movement is printed in the fade-in callback, where its errors are caught; the
+        ' wait indicator is hidden once the report opened or failed.
+        Modulo_Animacoes.Exibir_Tela(UC_Espera, Tela_Raiz, Tela_Em_Si, False, 300, 0, True,
+                                     New Animacoes.Opacidade_CallBack(Sub()
+                                                                          Try
+                                                                              Modulo_Relatorios.Imprimir_Relatorio_Paginado_v2(Tipos_Relatorio.Movimento, -1, "", Ordem_Layout,
+                                                                                                                                False, True, pasta_destino, True, Ordem_Movimento:=Controlador_Movimento.Linha.Ordem)
+                                                                              Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
+                                                                          Catch ex As S9_Excecao.Excecoes.Validacao.Lista_Esta_Vazia
+                                                                              Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
+                                                                              Exibir_Dialogo("Atenção", ex.Message)
+                                                                          Catch ex As Exception
+                                                                              Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
+                                                                              Exibir_Dialogo("Atenção", ex.Message, Retorna_Objeto_Foco_Aba_Atual())
+                                                                          End Try
+                                                                      End Sub))
     End Sub
 
 #End Region
@@ -1334,159 +1334,36 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 #Region "NFC-e cancellation, SAT menu and credit limit"
 
     ''' <summary>
-    ''' Cancels the sale's NFC-e as B_NFe_Cancelar cancels the NF-e: a saved sale, online and out of
-    ''' offline contingency, an NFC-e (model 65) issued and authorised, then the cancellation screen
-    ''' on the fiscal documents' events controller.
+    ''' The NFC-e cancellation and the SAT menu's cancel, query, consumer data and XML exports are the
+    ''' sale screens' shared routines (Modulo_Movimento_Saida).
     ''' </summary>
     Private Sub B_NFCe_Cancelar_MouseUp() Handles B_NFCe_Cancelar.MouseUp
-        If Controlador_Movimento.Linha.Ordem = 0 Then
-            Exibir_Dialogo("Atenção", "Encontre ou grave uma " & Controlador_Movimento.Entrada_Saida & ".", Retorna_Objeto_Foco_Aba_Atual)
-            Exit Sub
-        End If
-        If Ambiente.Banco_Dados.Base_OffLine Then
-            Exibir_Dialogo("Atenção", "Não será possível cancelar uma NFC-e quando estiver em modo offline.", Retorna_Objeto_Foco_Aba_Atual)
-            Exit Sub
-        End If
-        If Ambiente.Filial_Atual.Instancia.NFCe_Tipo_Emissao = Enumerador.Movimento.NFe.NFe_Tipo_Emissao.Contingencia_OffLine Then
-            Exibir_Dialogo("Atenção", "Não é possível cancelar uma NFC-e em Contigência Offline.", Retorna_Objeto_Foco_Aba_Atual)
-            Exit Sub
-        End If
-        Try
-            Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
-            Verificar_Permissao_Cancelar_NFe()
-            If Not Controlador_Movimento.Controlador_Documentos_Fiscais.Tem_Documento("65") Then
-                Exibir_Dialogo("Atenção", "NFCe não emitida.")
-                Exit Sub
-            End If
-            If Controlador_Movimento.Controlador_Documentos_Fiscais.Resumo_Documento("65").Protocolo_Autorizacao = "" Then
-                Exibir_Dialogo("Atenção", "Não é possível cancelar uma NFCe não autorizada.")
-                Exit Sub
-            End If
-            Controlador_Movimento.Controlador_Documentos_Fiscais.Controlador_NFe_Eventos.Tipo_Evento = Enumerador.Movimento.NFe.Tipo_Evento.Cancelamento
-            Controlador_Movimento.Controlador_Documentos_Fiscais.Controlador_NFe_Eventos.Controlador_Movimento = Controlador_Movimento
-            Dim _Tela As New Tela_Cancelar_NFe(Controlador_Movimento, Tela_Raiz, Tela_Em_Si, Enumerador.Movimento.NFe.Tipo_Evento.Cancelamento)
-            Exibir_Tela(_Tela, Tela_Raiz, Tela_Em_Si, True, 300, 0, True, AddressOf FindNFeByIdentification, Nothing, True, Nothing)
-        Catch ex As Exception
-            Exibir_Dialogo("Atenção", ex.Message)
-        End Try
+        Modulo_Movimento_Saida.Cancelar_NFCe(Me, Controlador_Movimento, AddressOf Verificar_Permissao_Cancelar_NFe)
     End Sub
 
-    ''' <summary>
-    ''' The sale's CF-e (model 59) when it was issued with an access key; otherwise tells why there is
-    ''' none and returns Nothing.
-    ''' </summary>
-    Private Function CFe_Emitido() As Movimento_Documentos_Fiscais
-        If Controlador_Movimento.Linha.Ordem = 0 Then
-            Exibir_Dialogo("Atenção", "Encontre ou grave uma " & Controlador_Movimento.Entrada_Saida & ".", Retorna_Objeto_Foco_Aba_Atual)
-            Return Nothing
-        End If
-        Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
-        If Not Controlador_Movimento.Controlador_Documentos_Fiscais.Tem_Documento("59") OrElse
-           String.IsNullOrEmpty(Controlador_Movimento.Controlador_Documentos_Fiscais.Resumo_Documento("59").Chave_Acesso) Then
-            Exibir_Dialogo("Atenção", "SAT não emitido.", Retorna_Objeto_Foco_Aba_Atual)
-            Return Nothing
-        End If
-        Return Controlador_Movimento.Controlador_Documentos_Fiscais.Resumo_Documento("59")
-    End Function
-
-    ''' <summary>
-    ''' Cancels the sale's CF-e in the SAT device after the user confirms; a cancelled one is refused.
-    ''' </summary>
     Private Sub B_SAT_Cancelar_MouseUp() Handles B_SAT_Cancelar.MouseUp
-        If Ambiente.Banco_Dados.Base_OffLine Then
-            Exibir_Dialogo("Atenção", "Não será possível cancelar o SAT quando estiver em modo offline.", Retorna_Objeto_Foco_Aba_Atual)
-            Exit Sub
-        End If
-        Try
-            Dim CFe = CFe_Emitido()
-            If CFe Is Nothing Then Exit Sub
-            If CFe.Documento_Cancelado Then
-                Exibir_Dialogo("Atenção", "Este CF-e já foi cancelado.", Retorna_Objeto_Foco_Aba_Atual)
-                Exit Sub
-            End If
-            If S9_Funcoes.Dialogo_Modal.Mostrar("Atenção", "Deseja cancelar o CF-e " & CFe.Numero & "?", Retorna_Objeto_Foco_Aba_Atual,
-                                                New String() {"Sim", "Não"}, New String() {"Estilo_Botao_Apagar", "Estilo_Botao_Busca"}, False, "Não",
-                                                S9_Funcoes.Tamanhos_Dialogo_Modal.Normal) <> "Sim" Then Exit Sub
-            Controlador_Movimento.Controlador_Movimento_SAT.Cancelar()
-            Grava_Log_V2(Acao_INTERMEDIARIO.Outras_Funcionalidades, "Cancelou o CF-e " & CFe.Numero, True, True)
-            Exibir_Dialogo("Atenção", "CF-e cancelado.", Retorna_Objeto_Foco_Aba_Atual)
-        Catch ex As Exception
-            Exibir_Dialogo("Atenção", ex.Message, Retorna_Objeto_Foco_Aba_Atual)
-        End Try
+        Modulo_Movimento_Saida.Cancelar_SAT(Me, Controlador_Movimento)
     End Sub
 
-    ''' <summary>
-    ''' Shows the sale's CF-e: its access key, issue date, whether it was cancelled and the device's
-    ''' last answer.
-    ''' </summary>
     Private Sub B_SAT_Consultar_MouseUp() Handles B_SAT_Consultar.MouseUp
-        Dim CFe = CFe_Emitido()
-        If CFe Is Nothing Then Exit Sub
-        Dim Retorno = Controlador_Movimento.Controlador_Movimento_SAT.Retorno_SAT
-        Exibir_Dialogo("Consultar SAT", "CF-e " & CFe.Numero & If(CFe.Documento_Cancelado, " (cancelado)", "") & vbCrLf &
-                                        "Chave: " & CFe.Chave_Acesso & vbCrLf &
-                                        "Emissão: " & If(CFe.Data_Emissao.HasValue, CFe.Data_Emissao.Value.ToString("dd/MM/yyyy HH:mm:ss"), "") &
-                                        If(Retorno.Codigo <> "", vbCrLf & "Retorno do SAT: " & Retorno.Codigo & " - " & Retorno.Mensagem, ""),
-                       Retorna_Objeto_Foco_Aba_Atual)
-        Grava_Log_V2(Acao_INTERMEDIARIO.IMPRESSAO_VISUALIZACAO, "Consultou SAT")
+        Modulo_Movimento_Saida.Consultar_SAT(Me, Controlador_Movimento)
     End Sub
 
-    ''' <summary>
-    ''' The consumer's data of the CF-e (document and name) are edited as before a sale is sent, while
-    ''' the CF-e was not issued yet.
-    ''' </summary>
     Private Sub B_SAT_Dados_Cliente_MouseUp() Handles B_SAT_Dados_Cliente.MouseUp
-        If Controlador_Movimento.Linha.Ordem <> 0 Then
-            Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
-            If Controlador_Movimento.Controlador_Documentos_Fiscais.Tem_Documento("59") AndAlso Controlador_Movimento.Controlador_Documentos_Fiscais.Resumo_Documento("59").Chave_Acesso <> "" Then
-                Exibir_Dialogo("Atenção", "SAT já foi autorizado.", Retorna_Objeto_Foco_Aba_Atual)
-                Exit Sub
-            End If
-        End If
+        If Not Modulo_Movimento_Saida.Permite_Dados_Cliente_SAT(Me, Controlador_Movimento) Then Exit Sub
         If Controlador_Movimento.Controlador_Cli_For.Linha.Cliente_Balcao Then Edita_Cli_Balcao(AddressOf FocusProductSearch) Else Edita_Cli_For(AddressOf FocusProductSearch)
     End Sub
 
-    ''' <summary>
-    ''' The SAT XML exports write the CF-e kept with the sale's fiscal documents into a folder the
-    ''' user picks (AD + access key, as the SAT names it); the cancellation one only for a cancelled
-    ''' CF-e and, as for the NFC-e, not offline.
-    ''' </summary>
     Private Sub B_SAT_Exportar_XML_Suporte_MouseUp() Handles B_SAT_Exportar_XML_Suporte.MouseUp
-        Exportar_XML_SAT(False)
+        Modulo_Movimento_Saida.Exportar_XML_SAT(Me, Controlador_Movimento, False)
     End Sub
 
     Private Sub B_SAT_Exportar_XML_Distribuicao_MouseUp() Handles B_SAT_Exportar_XML_Distribuicao.MouseUp
-        Exportar_XML_SAT(False)
+        Modulo_Movimento_Saida.Exportar_XML_SAT(Me, Controlador_Movimento, False)
     End Sub
 
     Private Sub B_SAT_Exportar_XML_Distribuicao_Cancelamento_MouseUp() Handles B_SAT_Exportar_XML_Distribuicao_Cancelamento.MouseUp
-        If Controlador_Movimento.Linha.Ordem <> 0 AndAlso Ambiente.Banco_Dados.Base_OffLine Then
-            Exibir_Dialogo("Atenção", "Não será possível exportar o XML de um SAT cancelado quando estiver em modo offline.", Retorna_Objeto_Foco_Aba_Atual)
-            Exit Sub
-        End If
-        Exportar_XML_SAT(True)
-    End Sub
-
-    Private Sub Exportar_XML_SAT(Cancelamento As Boolean)
-        Try
-            Dim CFe = CFe_Emitido()
-            If CFe Is Nothing Then Exit Sub
-            If Cancelamento AndAlso Not CFe.Documento_Cancelado Then
-                Exibir_Dialogo("Atenção", "Este CF-e não foi cancelado.", Retorna_Objeto_Foco_Aba_Atual)
-                Exit Sub
-            End If
-            If String.IsNullOrEmpty(CFe.XML_Autorizacao) Then
-                Exibir_Dialogo("Atenção", "O XML deste CF-e não foi gravado.", Retorna_Objeto_Foco_Aba_Atual)
-                Exit Sub
-            End If
-            Dim Popup As New System.Windows.Forms.FolderBrowserDialog With {.Description = "Pasta onde gravar o XML"}
-            If Popup.ShowDialog = System.Windows.Forms.DialogResult.Cancel OrElse Popup.SelectedPath = String.Empty Then Exit Sub
-            Dim Arquivo As String = IO.Path.Combine(Popup.SelectedPath, If(Cancelamento, "ADC", "AD") & CFe.Chave_Acesso & ".xml")
-            IO.File.WriteAllText(Arquivo, CFe.XML_Autorizacao, Text.Encoding.UTF8)
-            Exibir_Dialogo("Atenção", "Arquivo Exportado", Nothing, False, Nothing)
-        Catch ex As Exception
-            Exibir_Dialogo("Atenção", ex.Message, Nothing, False, Nothing)
-        End Try
+        Modulo_Movimento_Saida.Exportar_XML_SAT(Me, Controlador_Movimento, True)
     End Sub
 
     ''' <summary>

@@ -43,178 +43,35 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
 #Region "Exportar XML NFe"
 
+    ''' <summary>
+    ''' The XML exports of the sale's NF-e and NFC-e are the sale screens' shared routine (Modulo_Movimento_Saida).
+    ''' </summary>
     Private Sub B_NFCe_Exportar_XML_Suporte_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_NFCe_Exportar_XML_Suporte.MouseUp
-        ' Ordem = 0 means no saved sale is loaded, so there is nothing to export. The same guard
-        ' opens every export handler.
-        If Controlador_Movimento.Linha.Ordem = 0 Then
-            Exibir_Dialogo("Atenção", "Encontre ou grave uma " & Controlador_Movimento.Entrada_Saida & ".", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
-            Exit Sub
-        End If
-
-        Try
-            Dim M_NFe As New Classe_Movimento_NFe(Controlador_Movimento, Identificacao_Documento.NFCe)
-            ' Pesquisar reloads the fiscal documents of the current sale before Tem_Documento is
-            ' checked, so the check never uses a previous sale's documents.
-            Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
-
-            ' 65 is the NFC-e model code. This export uses a new Classe_Movimento_NFe built for
-            ' NFC-e instead of the controller's NF-e instance.
-            If Controlador_Movimento.Controlador_Documentos_Fiscais.Tem_Documento("65") Then
-
-                M_NFe.Exporta_XML(Tipo_XML.XML_Suporte)
-
-                Exibir_Dialogo("Atenção", "Arquivo Exportado", Nothing, False, Nothing)
-            Else
-                Exibir_Dialogo("Atenção", "NFCe não emitida.", Nothing, False, Nothing)
-            End If
-
-
-        Catch ex As Exception
-            Exibir_Dialogo("Atenção", ex.Message, Nothing, False, Nothing)
-        End Try
+        Modulo_Movimento_Saida.Exportar_XML_Nota(Me, Controlador_Movimento, Identificacao_Documento.NFCe, Tipo_XML.XML_Suporte)
     End Sub
 
-    ''' <summary>
-    ''' The NFC-e distribution exports work as the NFC-e support export above; the cancellation one
-    ''' is refused offline, as for the NF-e.
-    ''' </summary>
     Private Sub B_NFCe_Exportar_XML_Distribuicao_MouseUp() Handles B_NFCe_Exportar_XML_Distribuicao.MouseUp
-        Exportar_XML_NFCe(Tipo_XML.XML_Distribuicao)
+        Modulo_Movimento_Saida.Exportar_XML_Nota(Me, Controlador_Movimento, Identificacao_Documento.NFCe, Tipo_XML.XML_Distribuicao)
     End Sub
 
     Private Sub B_NFCe_Exportar_XML_Distribuicao_Cancelamento_MouseUp() Handles B_NFCe_Exportar_XML_Distribuicao_Cancelamento.MouseUp
-        If Controlador_Movimento.Linha.Ordem <> 0 AndAlso Ambiente.Banco_Dados.Base_OffLine Then
-            Exibir_Dialogo("Atenção", "Não será possível exportar o XML de uma NFC-e cancelada quando estiver em modo offline.", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
-            Exit Sub
-        End If
-        Exportar_XML_NFCe(Tipo_XML.XML_Distribuicao_Cancelamento)
-    End Sub
-
-    Private Sub Exportar_XML_NFCe(Tipo As Tipo_XML)
-        If Controlador_Movimento.Linha.Ordem = 0 Then
-            Exibir_Dialogo("Atenção", "Encontre ou grave uma " & Controlador_Movimento.Entrada_Saida & ".", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
-            Exit Sub
-        End If
-        Try
-            Dim M_NFe As New Classe_Movimento_NFe(Controlador_Movimento, Identificacao_Documento.NFCe)
-            Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
-            If Controlador_Movimento.Controlador_Documentos_Fiscais.Tem_Documento("65") Then
-                M_NFe.Exporta_XML(Tipo)
-                Exibir_Dialogo("Atenção", "Arquivo Exportado", Nothing, False, Nothing)
-            Else
-                Exibir_Dialogo("Atenção", "NFCe não emitida.", Nothing, False, Nothing)
-            End If
-        Catch ex As Exception
-            Exibir_Dialogo("Atenção", ex.Message, Nothing, False, Nothing)
-        End Try
+        Modulo_Movimento_Saida.Exportar_XML_Nota(Me, Controlador_Movimento, Identificacao_Documento.NFCe, Tipo_XML.XML_Distribuicao_Cancelamento)
     End Sub
 
     Private Sub B_NFe_Exportar_XML_Suporte_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_NFe_Exportar_XML_Suporte.MouseUp
-        If Controlador_Movimento.Linha.Ordem = 0 Then
-            Exibir_Dialogo("Atenção", "Encontre ou grave uma " & Controlador_Movimento.Entrada_Saida & ".", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
-            Exit Sub
-        End If
-
-        Try
-            Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
-
-            ' 55 is the NF-e model code. The export also requires the summary's Tipo_Documento to
-            ' be "P".
-            If Controlador_Movimento.Controlador_Documentos_Fiscais.Tem_Documento("55") _
-                        AndAlso Controlador_Movimento.Controlador_Documentos_Fiscais.Resumo_Documento("55").Tipo_Documento = "P" Then
-
-                Controlador_Movimento.Controlador_Movimento_NFe.Exporta_XML(Tipo_XML.XML_Suporte)
-
-                Exibir_Dialogo("Atenção", "Arquivo Exportado", Nothing, False, Nothing)
-            Else
-                Exibir_Dialogo("Atenção", "NFe não emitida.", Nothing, False, Nothing)
-            End If
-        Catch ex As Exception
-            Exibir_Dialogo("Atenção", ex.Message, Nothing, False, Nothing)
-        End Try
+        Modulo_Movimento_Saida.Exportar_XML_Nota(Me, Controlador_Movimento, Identificacao_Documento.NFe, Tipo_XML.XML_Suporte)
     End Sub
 
     Private Sub B_NFe_Exportar_XML_Distribuicao_Cancelamento_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_NFe_Exportar_XML_Distribuicao_Cancelamento.MouseUp
-        If Controlador_Movimento.Linha.Ordem = 0 Then
-            Exibir_Dialogo("Atenção", "Encontre ou grave uma " & Controlador_Movimento.Entrada_Saida & ".", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
-            Exit Sub
-        End If
-
-        ' The cancellation and correction-letter exports are refused offline. The support and
-        ' plain distribution exports have no such check.
-        If Ambiente.Banco_Dados.Base_OffLine Then
-            Exibir_Dialogo("Atenção", "Não será possível exportar o XML de uma NF-e cancelada quando estiver em modo offline.", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
-            Exit Sub
-        End If
-
-        Try
-            Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
-
-            If Controlador_Movimento.Controlador_Documentos_Fiscais.Tem_Documento("55") _
-                        AndAlso Controlador_Movimento.Controlador_Documentos_Fiscais.Resumo_Documento("55").Tipo_Documento = "P" Then
-
-                Controlador_Movimento.Controlador_Movimento_NFe.Exporta_XML(Tipo_XML.XML_Distribuicao_Cancelamento)
-
-                Exibir_Dialogo("", "Arquivo Exportado", Nothing, False, Nothing)
-            Else
-                Exibir_Dialogo("Atenção", "NFe não emitida.", Nothing, False, Nothing)
-            End If
-
-        Catch ex As Exception
-            Exibir_Dialogo("Atenção", ex.Message, Nothing, False, Nothing)
-        End Try
+        Modulo_Movimento_Saida.Exportar_XML_Nota(Me, Controlador_Movimento, Identificacao_Documento.NFe, Tipo_XML.XML_Distribuicao_Cancelamento)
     End Sub
 
     Private Sub B_NFe_Exportar_XML_Distribuicao_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_NFe_Exportar_XML_Distribuicao.MouseUp
-        If Controlador_Movimento.Linha.Ordem = 0 Then
-            Exibir_Dialogo("Atenção", "Encontre ou grave uma " & Controlador_Movimento.Entrada_Saida & ".", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
-            Exit Sub
-        End If
-
-        Try
-            Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
-
-            If Controlador_Movimento.Controlador_Documentos_Fiscais.Tem_Documento("55") _
-                      AndAlso Controlador_Movimento.Controlador_Documentos_Fiscais.Resumo_Documento("55").Tipo_Documento = "P" Then
-
-                Controlador_Movimento.Controlador_Movimento_NFe.Exporta_XML(Tipo_XML.XML_Distribuicao)
-
-                Exibir_Dialogo("", "Arquivo Exportado", Nothing, False, Nothing)
-            Else
-                Exibir_Dialogo("Atenção", "NFe não emitida.", Nothing, False, Nothing)
-            End If
-
-        Catch ex As Exception
-            Exibir_Dialogo("Atenção", ex.Message, Nothing, False, Nothing)
-        End Try
+        Modulo_Movimento_Saida.Exportar_XML_Nota(Me, Controlador_Movimento, Identificacao_Documento.NFe, Tipo_XML.XML_Distribuicao)
     End Sub
 
     Private Sub B_NFe_Exportar_XML_Distribuicao_Carta_Correcao_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_NFe_Exportar_XML_Distribuicao_Carta_Correcao.MouseUp
-        If Controlador_Movimento.Linha.Ordem = 0 Then
-            Exibir_Dialogo("Atenção", "Encontre ou grave uma " & Controlador_Movimento.Entrada_Saida & ".", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
-            Exit Sub
-        End If
-
-        If Ambiente.Banco_Dados.Base_OffLine Then
-            Exibir_Dialogo("Atenção", "Não será possível exportar o XML da carta de correção de uma NF-e quando estiver em modo offline.", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
-            Exit Sub
-        End If
-
-        Try
-            Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
-
-            If Controlador_Movimento.Controlador_Documentos_Fiscais.Tem_Documento("55") _
-                AndAlso Controlador_Movimento.Controlador_Documentos_Fiscais.Resumo_Documento("55").Tipo_Documento = "P" Then
-
-                Controlador_Movimento.Controlador_Movimento_NFe.Exporta_XML(Tipo_XML.XML_Distribuicao_Carta_Correcao)
-
-                Exibir_Dialogo("", "Arquivo Exportado", Nothing, False, Nothing)
-            Else
-                Exibir_Dialogo("Atenção", "NFe não emitida.", Nothing, False, Nothing)
-            End If
-        Catch ex As Exception
-            Exibir_Dialogo("Atenção", ex.Message, Nothing, False, Nothing)
-        End Try
+        Modulo_Movimento_Saida.Exportar_XML_Nota(Me, Controlador_Movimento, Identificacao_Documento.NFe, Tipo_XML.XML_Distribuicao_Carta_Correcao)
     End Sub
 
     ''' <summary>

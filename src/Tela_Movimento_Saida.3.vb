@@ -215,7 +215,7 @@ Partial Public Class Tela_Movimento_Saida
         End If
     End Function
 #Region "Sangria"
-    Private Sub B_Sangria_MouseUp()
+    Private Sub B_Sangria_MouseUp() Handles Sangria.MouseUp
         ' Caixa_Atual.Ordem 0 means the user logged in without a cash register, and a withdrawal
         ' needs one.
         If Ambiente.Caixa_Atual.Ordem = 0 Then

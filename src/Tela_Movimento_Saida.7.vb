@@ -239,7 +239,7 @@ Partial Public Class Tela_Movimento_Saida
                     Exibir_Dialogo("Atenção", "O funcionário '" & Ambiente.Usuario_Atual.Instancia.Apelido & "' não tem permissão para imprimir Ticket.", Retorna_Objeto_Foco_Aba_Atual, False, Sub() e.Chamar_Proxima())
                     Return
                 Else
-                    Busca_Basico_Ticket_Selecionou_Entidade((New Layout_Impressao() {Controlador_Movimento.Configuracoes_Movimento.Lista_Layout_Configuravel_Ticket.FirstOrDefault(Function(L) L.CODIGO_MODELO = CInt(Controlador_Movimento.Configuracoes_Movimento.ORDEM_LAYOUT_FIXO_GRAVAR))}).ToList)
+                    Busca_Basico_Ticket_Selecionou_Entidade((New Layout_Impressao() {Controlador_Movimento.Configuracoes_Movimento.Lista_Layout_Configuravel_Ticket.FirstOrDefault(Function(L) L.Ordem = Controlador_Movimento.Configuracoes_Movimento.ORDEM_LAYOUT_FIXO_GRAVAR)}).ToList)
                 End If
             Else
                 e.Chamar_Proxima()
@@ -260,7 +260,7 @@ Partial Public Class Tela_Movimento_Saida
                     Exibir_Dialogo("Atenção", "O funcionário '" & Ambiente.Usuario_Atual.Instancia.Apelido & "' não tem permissão para imprimir Ticket.", Retorna_Objeto_Foco_Aba_Atual, False, Sub() e.Chamar_Proxima())
                     Return
                 Else
-                    Busca_Basico_Ticket_Selecionou_Entidade((New Layout_Impressao() {Controlador_Movimento.Configuracoes_Movimento.Lista_Layout_Configuravel_Ticket.FirstOrDefault(Function(L) L.CODIGO_MODELO = CInt(Controlador_Movimento.Configuracoes_Movimento.ORDEM_LAYOUT_FIXO_RECEBER))}).ToList)
+                    Busca_Basico_Ticket_Selecionou_Entidade((New Layout_Impressao() {Controlador_Movimento.Configuracoes_Movimento.Lista_Layout_Configuravel_Ticket.FirstOrDefault(Function(L) L.Ordem = Controlador_Movimento.Configuracoes_Movimento.ORDEM_LAYOUT_FIXO_RECEBER)}).ToList)
                 End If
             Else
                 e.Chamar_Proxima()

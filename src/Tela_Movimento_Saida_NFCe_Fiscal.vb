@@ -246,12 +246,13 @@ Public Class Tela_Movimento_Saida_NFCe_Fiscal
 
 #Region "Janela DANFE - NFC-e"
     ''' <summary>
-    ''' The printout opens only after the invoice exists. The check runs on every mouse-up, so a
-    ''' click before emission only shows the warning.
+    ''' The printout opens only after the invoice exists (the fiscal documents are read again first). The base
+    ''' handler (the one the menu entry runs) opens the NFC-e's DANFE and shows what stops it.
     ''' </summary>
-    Public Sub B_NFCe_Danfe_MouseUp() Handles B_NFCe_Danfe.MouseUp
+    Public Overrides Sub B_NFCe_Danfe_MouseUp()
 
         'Verifica se a nota pode ser impresa.
+        Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
         If Controlador_Movimento.Controlador_Documentos_Fiscais.Tem_Documento("65") = False Then
             ' The printout class is never created without this document. The dialog gets no focus
             ' target, so focus is not moved.
@@ -259,12 +260,8 @@ Public Class Tela_Movimento_Saida_NFCe_Fiscal
             Exit Sub
         End If
 
-        'Instacia a classe.
-        Dim Classe_Danfe As IClasse_Danfe = Instancia_Classe_Danfe()
-
         'Exibe o danfe.
-        Classe_Danfe.Abrir_Danfe(Me.Controlador_Movimento.Controlador_Movimento_NFe, Identificacao_Documento.Area_Administrativa_ADM, Nothing, False)
-
+        MyBase.B_NFCe_Danfe_MouseUp()
 
     End Sub
 

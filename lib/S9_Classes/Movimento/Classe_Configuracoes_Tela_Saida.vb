@@ -99,12 +99,15 @@ Public Class Classe_Configuracoes_Tela_Saida
         End Get
     End Property
 
-    ''' <summary>The print layouts chosen for the screen's tickets (field LAYOUTS_TICKET: their keys, comma separated).</summary>
+    ''' <summary>
+    ''' The ticket print layouts (of the kind the sale screens' ticket search lists), by name: those the screen's
+    ''' automatic ticket may be fixed to (ORDEM_LAYOUT_FIXO_GRAVAR, ORDEM_LAYOUT_FIXO_RECEBER, FISCAL_ORDEM_TICKET hold
+    ''' the Ordem of one).
+    ''' </summary>
     Public ReadOnly Property Lista_Layout_Configuravel_Ticket As List(Of Layout_Impressao)
         Get
-            Dim Ordens = Ler("", "LAYOUTS_TICKET").Split(","c).Where(Function(T) IsNumeric(T)).Select(Function(T) CInt(T)).ToList
-            If Ordens.Count = 0 Then Return New List(Of Layout_Impressao)
-            Return Contexto_Lista.Set(Of Layout_Impressao)().Where(Function(L) Ordens.Contains(L.Ordem)).ToList
+            Dim Tipo_Ticket = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Layout_Configuravel.Enum_Tipos_Layout.Recibo_PIMACO))
+            Return Contexto_Lista.Set(Of Layout_Impressao)().Where(Function(L) L.Tipo_Layout = Tipo_Ticket).OrderBy(Function(L) L.Nome).ToList
         End Get
     End Property
 

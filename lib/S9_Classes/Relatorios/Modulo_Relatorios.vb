@@ -12,27 +12,29 @@ Imports S9_Excecao.Excecoes.Validacao
 Public Module Modulo_Relatorios
 
     ''' <summary>
-    ''' Prints the movement Ordem_Movimento (Tipos_Relatorio.Movimento) or its accounts of the kind Tipo_Relatorio
-    ''' (Tipo_Movimento_Financeiro, all kinds when empty) with the layout Ordem_Layout. The printer is the name given
-    ''' as Impressora or as Destino (the other being the booklet's matrix flag or -1); Visualizar shows a preview
-    ''' first. Lista_Esta_Vazia when there is nothing to print.
+    ''' Prints the movement Ordem_Movimento (Tipos_Relatorio.Movimento) or its accounts of the kinds Tipos_Conta (else
+    ''' of the kind Tipo_Relatorio; Tipo_Movimento_Financeiro, all kinds when neither names one) with the layout
+    ''' Ordem_Layout. The printer is the name given as Impressora or as Destino (the other being the booklet's matrix
+    ''' flag or -1); Visualizar shows a preview first. Lista_Esta_Vazia when there is nothing to print.
     ''' </summary>
     Public Sub Imprimir_Relatorio_Paginado_v2(Tipo As Tipos_Relatorio, Impressora As Object, Tipo_Relatorio As String, Ordem_Layout As Integer,
                                               Visualizar As Boolean, Paginado As Boolean, Optional Destino As Object = Nothing,
-                                              Optional Usar_Destino As Boolean = False, Optional Ordem_Movimento As Integer = 0)
+                                              Optional Usar_Destino As Boolean = False, Optional Ordem_Movimento As Integer = 0,
+                                              Optional Tipos_Conta As IEnumerable(Of String) = Nothing)
         Dim Nome_Impressora = If(TypeOf Destino Is String AndAlso CStr(Destino) <> "", CStr(Destino), If(TypeOf Impressora Is String, CStr(Impressora), Nothing))
-        Dim Linhas = Texto_Movimento(Ordem_Layout, Ordem_Movimento, If(Tipo = Tipos_Relatorio.Tipo_Movimento_Financeiro, If(Tipo_Relatorio, ""), Nothing))
+        If Tipos_Conta Is Nothing Then Tipos_Conta = If(String.IsNullOrEmpty(Tipo_Relatorio), New String() {}, {Tipo_Relatorio})
+        Dim Linhas = Texto_Movimento(Ordem_Layout, Ordem_Movimento, If(Tipo = Tipos_Relatorio.Tipo_Movimento_Financeiro, Tipos_Conta, Nothing))
         Dim Modelo As New Modelo_Relatorio("")
         Modelo.Coluna("Texto", "")
         Relatorio.Abrir(Linhas.Select(Function(L) New With {.Texto = L}).ToList(), Modelo, Not Visualizar, Impressora:=Nome_Impressora)
     End Sub
 
     ''' <summary>
-    ''' The lines of the movement Ordem_Movimento in the layout Ordem_Layout, as they are printed; with Contas_Do_Tipo
-    ''' (a kind of account, "" for all) one copy per account of the movement of that kind, as a booklet. Lista_Esta_Vazia
-    ''' when there is nothing to print.
+    ''' The lines of the movement Ordem_Movimento in the layout Ordem_Layout, as they are printed; with Contas_Dos_Tipos
+    ''' (kinds of account, none for all) one copy per account of the movement of those kinds, as a booklet.
+    ''' Lista_Esta_Vazia when there is nothing to print.
     ''' </summary>
-    Public Function Texto_Movimento(Ordem_Layout As Integer, Ordem_Movimento As Integer, Optional Contas_Do_Tipo As String = Nothing) As List(Of String)
+    Public Function Texto_Movimento(Ordem_Layout As Integer, Ordem_Movimento As Integer, Optional Contas_Dos_Tipos As IEnumerable(Of String) = Nothing) As List(Of String)
         If Ordem_Movimento = 0 Then Throw New Lista_Esta_Vazia("Movimento", "Não há movimento para imprimir.")
         Dim Linhas As New List(Of String)
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
@@ -43,11 +45,9 @@ Public Module Modulo_Relatorios
             Dim Itens = Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking().Where(Function(I) I.Ordem_Movimento = Ordem_Movimento AndAlso Not I.Linha_Excluida).ToList()
             Dim Ordem_Cli_For = Movimento.Ordem_Cli_For
             Dim Cliente = Contexto.Set(Of Cli_For)().AsNoTracking().FirstOrDefault(Function(C) C.Ordem = Ordem_Cli_For)
-            If Contas_Do_Tipo IsNot Nothing Then
+            If Contas_Dos_Tipos IsNot Nothing Then
                 Dim Acertos = Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Where(Function(F) F.Ordem_Movimento = Ordem_Movimento).Select(Function(F) F.Ordem)
-                Dim Contas = Contexto.Set(Of Financeiro_Contas)().AsNoTracking().
-                    Where(Function(C) Acertos.Contains(C.Ordem_Formas_Recebimento_Pagamento) AndAlso (Contas_Do_Tipo = "" OrElse C.Tipo = Contas_Do_Tipo)).
-                    OrderBy(Function(C) C.Data_Vencimento).ToList()
+                Dim Contas = Contas_Dos_Acertos(Contexto.Set(Of Financeiro_Contas)().AsNoTracking(), Acertos, Contas_Dos_Tipos.ToList()).ToList()
                 If Contas.Count = 0 Then Throw New Lista_Esta_Vazia("Contas", "O movimento não tem contas deste tipo para imprimir.")
                 For Each Conta In Contas
                     Linhas.AddRange(Montar_Texto(Campos, {Conta, Movimento, Cliente}, Itens))
@@ -58,6 +58,13 @@ Public Module Modulo_Relatorios
             End If
         End Using
         Return Linhas
+    End Function
+
+    ''' <summary>The accounts made by the settlements Acertos of the kinds Tipos (every kind when none), by due date.</summary>
+    Public Function Contas_Dos_Acertos(Contas As IQueryable(Of Financeiro_Contas), Acertos As IQueryable(Of Integer), Tipos As List(Of String)) As IQueryable(Of Financeiro_Contas)
+        Dim Todos_Tipos = Tipos.Count = 0
+        Return Contas.Where(Function(C) Acertos.Contains(C.Ordem_Formas_Recebimento_Pagamento) AndAlso (Todos_Tipos OrElse Tipos.Contains(C.Tipo))).
+            OrderBy(Function(C) C.Data_Vencimento)
     End Function
 
     ''' <summary>
