@@ -396,6 +396,22 @@ Public Module Modulo_Movimento_Saida
         Relatorio.Abrir(Contas, Rel, False, Nothing, Nothing, "Faturas", False)
     End Sub
 
+    ''' <summary>
+    ''' Before the receipt of a coupon sale is written, its coupon is paid and closed in the fiscal printer
+    ''' (Fecha_Cupom_Fiscal, with the footer the settings give). False, with the reason shown, when the printer did not
+    ''' close it: the sale is then not written.
+    ''' </summary>
+    Public Function Fechar_Cupom_Fiscal(Tela As Object, Controlador_Movimento As Classe_Movimento_Saida_Tela_Saida_Fiscal) As Boolean
+        If Not Controlador_Movimento.Emite_Cupom_Fiscal OrElse Controlador_Movimento.Cupom_Fechado Then Return True
+        Try
+            If Controlador_Movimento.Fecha_Cupom_Fiscal(Controlador_Movimento.Mensagem_Cupom_Fiscal()) Then Return True
+            Avisar(Tela, "A impressora fiscal não fechou o cupom. A venda não foi gravada.")
+        Catch ex As Exception
+            Avisar(Tela, ex.Message & vbCrLf & "A venda não foi gravada.")
+        End Try
+        Return False
+    End Function
+
 #Region "Fiscal documents' menu entries"
 
     ''' <summary>Shows the message on the screen, the focus going back to its current tab.</summary>

@@ -158,6 +158,36 @@ Partial Public MustInherit Class MovementScreenBase
     End Sub
 
     ''' <summary>
+    ''' The surcharge panel, as the discount one: it needs items and no discount, and in fiscal mode a document takes
+    ''' one discount or surcharge only. An effected document still shows the panel, with new entries disabled.
+    ''' </summary>
+    Public Sub Chamar_Tela_Acrescimos()
+        Dim Foco = _UC_Movimento_Prod_Serv.UC_Movimento_Prod_Serv_Cabecalho.Busca_ProdServ
+        If Controlador_Movimento.Controlador_Itens.Lista_Sem_Excluidos.Count = 0 Then
+            Exibir_Dialogo("Atenção", "Nenhum produto ou serviço foi lançado ainda.", Foco, False, Nothing)
+            Exit Sub
+        End If
+        If Controlador_Movimento.Linha.Desconto_Valor_Somado > 0 Then
+            Exibir_Dialogo("Atenção", "Já foi lançado desconto nesta " & Controlador_Movimento.Entrada_Saida_Minusculo & " e não será possível lançar um acréscimo", Foco, False, Nothing)
+            Exit Sub
+        End If
+        If Controlador_Movimento.Linha.Acrescimo_Valor_Somado > 0 And S9_Ambiente.Ambiente.Fiscal.Geral.Executando_Fiscal Then
+            Exibir_Dialogo("Atenção", "Já foi lançado acréscimo nesta " & Controlador_Movimento.Entrada_Saida_Minusculo & " e não será possível lançar novamente.", Foco, False, Nothing)
+            Exit Sub
+        End If
+
+        _UC_Acrescimo = New UC_Movimento_Descontos_Acrescimos(Me, UC_Movimento_Descontos_Acrescimos.Tipo_Tela.Acrescimo, Controlador_Movimento.Linha, 100D, 100D, 100D, "", "", "")
+        S9_Funcoes.Modulo_Animacoes.Exibir_Tela(_UC_Acrescimo, Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
+        _UC_Acrescimo.Grid_Novos.IsEnabled = Not (Controlador_Movimento.Linha.Efetivado_Estoque Or Controlador_Movimento.Linha.Efetivado_Financeiro)
+
+        Grava_Log_V2(S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Operacionais, "Abriu Tela de Acréscimos", True, True)
+    End Sub
+
+    Private Sub B_Acrescimo_MouseUp() Handles B_Acrescimo.MouseUp
+        Chamar_Tela_Acrescimos()
+    End Sub
+
+    ''' <summary>
     ''' The discount and surcharge panels raise the same event into this one handler.
     ''' </summary>
     Private Sub _UC_Desconto_Acrescimo_Calcula_Desconto(ByVal Novo_Desconto As S9_Classes.Classe_Novos_Descontos_Acrescimos_Movimento) _

@@ -842,6 +842,10 @@ Partial Public Class DeliveryScreen
 
                                                                         End If
                                                                     End Sub)
+                                      ElseIf Despachou AndAlso Filial_Atual.Instancia.Utilizo_Modulos_Fiscais AndAlso Controlador.Controlador_NFe.Lista_Selecionada.Count > 0 Then
+                                          ' The notes of the sales dispatched, read before the dispatch, are
+                                          ' offered for printing (Dialogo_Imprimir_Autorizadas).
+                                          _Dialogo_Imprimir_Autorizadas = New Dialogo(Grid_Raiz, Tela_Em_Si, "Atenção", "Deseja imprimir o DANFE das NF-e autorizadas?", {"Sim", "Não"}, {"Estilo_Botao_Busca", "Estilo_Botao_Apagar"}, False, "Sim", Tamanhos_Dialogo_Modal.Grande_Automatico, Nothing, B_Despachar_Tipos, False, "", True, False)
                                       End If
 
                                   End Sub)

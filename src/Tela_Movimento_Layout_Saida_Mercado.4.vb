@@ -183,7 +183,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
                 ' The permission is checked before the menu item's enabled state, so a user
                 ' without it cannot close the day from the keyboard.
                 If Controlador_Movimento.Permissoes_Movimento.PODE_FECHAR_CAIXA_ATALHO Then
-                    If Fechar_Dia.IsEnabled Then Item_Fechar_Dia_MouseUp()
+                    If Fechar_Dia.IsEnabled Then B_Fechar_Dia_MouseUp()
                 End If
             Case Key.F10 '//Atalhos
                 If Controlador_Movimento.Tipo_Operacao = 1 Then Exibir_Tela_Atalho()

@@ -516,6 +516,8 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado_Fiscal
         e.Chamar_Proxima()
     End Sub
     Protected Overrides Sub Confirmou_Recebimento_Pagamento()
+        ' A coupon sale is written only once its coupon was paid and closed in the printer.
+        If Not Modulo_Movimento_Saida.Fechar_Cupom_Fiscal(Me, Controlador_Movimento) Then Exit Sub
         ' The drawer opens only for a sale that is effected financially and only when automatic
         ' opening is configured. It opens before the base confirmation runs.
         If Me.Controlador_Movimento.Linha.Efetivado_Financeiro AndAlso Ex_Enumeradores.Ler_Item(Of Operacao_Saida, String)(Me.Controlador_Movimento.Linha.Tipo_Operacao) = Operacao_Saida.Venda AndAlso

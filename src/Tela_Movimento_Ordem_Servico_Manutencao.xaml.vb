@@ -873,16 +873,30 @@ Public Class Tela_Movimento_Ordem_Servico_Manutencao : Inherits UserControl : Im
 
     End Sub
 
+    ''' <summary>
+    ''' Prints the order's movement in the layout chosen, on the computer's ticket printer (or the one the user picks;
+    ''' a blank choice cancels), behind a wait indicator that goes once the report opened or failed.
+    ''' </summary>
     Private Sub Impressao_Ticket_Customizada(Ordem_Layout As Integer, Ticket_Matricial As Boolean)
+        Dim Impressora As String = Ambiente.Computador_Atual.Impressora_Padrao_Ticket
+        If String.IsNullOrWhiteSpace(Impressora) Then
+            Impressora = Relatorio.Mostrar_Tela_Selecionar_Impressora().Nome
+            If String.IsNullOrWhiteSpace(Impressora) Then Exit Sub
+        End If
+        Dim Ordem_Movimento = Controlador.Linha.Ordem
         Dim Espera As New Espera_Circular
-        Try
-            Modulo_Animacoes.Exibir_Tela(Espera, Tela_Raiz, Tela_Em_Si, False, 300, 0, True, Nothing, Nothing, True, Nothing)
-        Catch ex As Exception
-            Modulo_Animacoes.Ocultar_Tela(Espera, 300, 0, True,
-                                          Sub()
-                                              Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Grande, Nothing, Nothing, Nothing, "", TextAlignment.Center, False, True, False)
-                                          End Sub, False, Nothing)
-        End Try
+        Modulo_Animacoes.Exibir_Tela(Espera, Tela_Raiz, Tela_Em_Si, False, 300, 0, True,
+                                     Sub()
+                                         Try
+                                             Modulo_Relatorios.Imprimir_Relatorio_Paginado_v2(Tipos_Relatorio.Movimento, -1, "", Ordem_Layout, False, True, Impressora, True, Ordem_Movimento:=Ordem_Movimento)
+                                             Modulo_Animacoes.Ocultar_Tela(Espera, 300, 0, True, Nothing, False, Nothing)
+                                         Catch ex As Exception
+                                             Modulo_Animacoes.Ocultar_Tela(Espera, 300, 0, True,
+                                                                           Sub()
+                                                                               Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Grande, Nothing, Nothing, Nothing, "", TextAlignment.Center, False, True, False)
+                                                                           End Sub, False, Nothing)
+                                         End Try
+                                     End Sub, Nothing, True, Nothing)
     End Sub
 
     Private Sub Tela_Movimento_Ordem_Servico_Manutencao_KeyDown(sender As System.Object, e As KeyEventArgs) Handles Me.KeyDown

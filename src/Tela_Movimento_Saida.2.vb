@@ -163,8 +163,36 @@ Partial Public Class Tela_Movimento_Saida
             Exit Sub
         End If
 
+        ' The receipt of the accounts the settlement writes follows the save (Pos_Gravacao_Recibo).
+        _Recibo_Apos_Gravar = True
         Await Salvar_Itens_Contas()
 
+    End Sub
+
+    ''' <summary>Set when the receipt was confirmed: once the sale is written and effected, its receipt follows.</summary>
+    Private _Recibo_Apos_Gravar As Boolean
+
+    ''' <summary>
+    ''' After a confirmed receipt, the receipt of the accounts the sale's settlement wrote (CashWithdrawalGuard.ShowReceipt)
+    ''' follows as OBRIGATORIEDADE_IMPRESSAO_RECIBO says: Imprimir opens it, Perguntar asks first; the chain goes on when
+    ''' it closes.
+    ''' </summary>
+    Protected Sub Pos_Gravacao_Recibo(e As Chamadas_Assincronas_Args)
+        Dim Recibo = _Recibo_Apos_Gravar AndAlso Controlador_Movimento.Linha.Efetivado_Financeiro
+        _Recibo_Apos_Gravar = False
+        Dim Obrigatoriedade = Controlador_Movimento.Configuracoes_Movimento.OBRIGATORIEDADE_IMPRESSAO_RECIBO
+        If Recibo AndAlso Obrigatoriedade = CStr(Ler_Codigo(Enumerador.Financeiro.Obrigatoriedade.Perguntar)) Then
+            Recibo = Dialogo_Modal.Mostrar("Atenção", "Deseja imprimir o recibo agora?", Retorna_Objeto_Foco_Aba_Atual, {"Sim", "Não"},
+                                           {"Estilo_Botao_Busca", "Estilo_Botao_Apagar"}, False, "Sim", Tamanhos_Dialogo_Modal.Medio) = "Sim"
+        ElseIf Obrigatoriedade <> CStr(Ler_Codigo(Enumerador.Financeiro.Obrigatoriedade.Imprimir)) Then
+            Recibo = False
+        End If
+        If Recibo Then
+            Dim Guarda As New CashWithdrawalGuard With {.Owner = Me, .AfterAction = Sub() e.Chamar_Proxima()}
+            Guarda.ShowReceipt()
+        Else
+            e.Chamar_Proxima()
+        End If
     End Sub
 
     ''' <summary>Whether the payment was already confirmed once since the receipt tab opened.</summary>

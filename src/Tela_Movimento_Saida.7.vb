@@ -372,6 +372,7 @@ Partial Public Class Tela_Movimento_Saida
         Criar_Lista_Chamadas_Pos_Gravacao.Adicionar(AddressOf Pos_Gravacao_Verifica_Permissao)
         Criar_Lista_Chamadas_Pos_Gravacao.Adicionar(AddressOf Pos_Gravacao_Aviso_Carga_Tributaria)
         Criar_Lista_Chamadas_Pos_Gravacao.Adicionar(AddressOf Pos_Gravacao_Impressao_Ticket)
+        Criar_Lista_Chamadas_Pos_Gravacao.Adicionar(AddressOf Pos_Gravacao_Recibo)
         Criar_Lista_Chamadas_Pos_Gravacao.Adicionar(AddressOf Pos_Gravacao_Exibir_Tela_Atalho)
         Criar_Lista_Chamadas_Pos_Gravacao.Adicionar(AddressOf Pos_Gravacao_Chamar_Tela_Limpar_Tela)
         Criar_Lista_Chamadas_Pos_Gravacao.Adicionar(AddressOf Pos_Gravacao_Chamar_Tela_Inicio)
@@ -392,6 +393,8 @@ Partial Public Class Tela_Movimento_Saida
             lista.Executar()
 
 
+        Else
+            _Recibo_Apos_Gravar = False
         End If
 
         _DChecker_Dados_Nota_Consumidor.Start()

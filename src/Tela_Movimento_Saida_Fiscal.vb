@@ -552,6 +552,8 @@ Partial Public Class Tela_Movimento_Saida_Fiscal
 
 
     Protected Overrides Sub Confirmou_Recebimento_Pagamento()
+        ' A coupon sale is written only once its coupon was paid and closed in the printer.
+        If Not Modulo_Movimento_Saida.Fechar_Cupom_Fiscal(Me, Controlador_Movimento) Then Exit Sub
         ' The drawer opens before the base confirmation, and only for an effective Venda with
         ' automatic opening configured.
         If Me.Controlador_Movimento.Linha.Efetivado_Financeiro AndAlso Ler_Item(Of Enumerador.Operacao_Saida, String)(Controlador_Movimento.Linha.Tipo_Operacao) = Enumerador.Operacao_Saida.Venda AndAlso Controlador_Movimento.Configuracoes_Movimento.ABRIR_GAVETA_AUTOMATICAMENTE Then

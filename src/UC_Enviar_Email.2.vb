@@ -31,6 +31,9 @@ Public Class UC_Enviar_Email(Of Tipo_Controlador As {S9_Classes.IEnvio_Email, Ja
             If String.IsNullOrWhiteSpace(Text_Emails.Text) Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("E-mails")
             Using Mensagem = S9_Classes.Classe_Configuracoes_Email.Nova_Mensagem(Config, Text_Emails.Text.Replace(";"c, ","c), If(_Layout_Escolhido?.Assunto, ""), If(_Email_Criado?.Mensagem_HTML, "")),
                   Cliente = S9_Classes.Classe_Configuracoes_Email.Cliente_Smtp(Config)
+                ' A service order's e-mail takes the order's extract with it.
+                Dim Ordem_Servico = TryCast(CObj(Controlador), S9_Classes.Classe_Envio_Email_Ordens_Servico)
+                If Ordem_Servico IsNot Nothing Then Mensagem.Attachments.Add(New Net.Mail.Attachment(New IO.MemoryStream(Ordem_Servico.Extrato_Pdf()), "Extrato_OS.pdf", "application/pdf"))
                 Cliente.Send(Mensagem)
             End Using
             S9_Funcoes.Dialogo.Exibir(_Container_Raiz, Tela_Em_Si, "Atenção", "E-mail enviado.", Nothing, Nothing, False, "", 1, Nothing, B_Voltar, Nothing, "", TextAlignment.Center, False, True, False)

@@ -28,6 +28,95 @@ Public Class Venda_Documentos_Impressoes_Testes
         Assert.Equal("Não há movimento para imprimir.", Erro.Message)
     End Sub
 
+    <Fact>
+    Public Sub Cupom_Abre_No_Primeiro_Item_E_Fecha_Pago_Com_As_Formas_Do_Acerto()
+        Dim Impressora As New Impressora_Gravando With {.Resposta_Fechamento = True}
+        Impressora_Fiscal.Instancia = Impressora
+        Try
+            Dim Venda As New Classe_Movimento_Saida_Tela_Saida_Fiscal With {.Linha = New Movimento With {.Entrada_Saida = "S", .Desconto_Valor_Somado = 1D}}
+            Dim Item As New Movimento_Item_Saida With {.Quantidade = 2D, .Preco_Unitario = 5D}
+            Item.Linha_Banco_Dados.Codigo = "A1"
+            Venda.Registra_Item_Cupom_Fiscal(Item)
+            Venda.Registra_Item_Cupom_Fiscal(Item)
+            Venda.Controlador_Itens.Lista_Adiciona_Linha(Item)
+            Venda.Controlador_Formas_Recebimento_Pagamento.Linha.Dinheiro_Valor = 19D
+
+            Assert.True(Venda.Fecha_Cupom_Fiscal("Volte sempre"))
+            Assert.True(Venda.Cupom_Fechado)
+            Assert.Equal({"Abre", "Item A1 2 5", "Item A1 2 5", "Totaliza 1", "Paga Dinheiro 19", "Fecha Volte sempre"}, Impressora.Comandos)
+
+            Impressora.Resposta_Fechamento = False
+            Dim Recusada As New Classe_Movimento_Saida_Tela_Saida_Fiscal With {.Linha = New Movimento With {.Entrada_Saida = "S"}}
+            Recusada.Registra_Item_Cupom_Fiscal(Item)
+            Recusada.Controlador_Itens.Lista_Adiciona_Linha(Item)
+            Assert.False(Recusada.Fecha_Cupom_Fiscal(""))
+            Assert.False(Recusada.Cupom_Fechado)
+        Finally
+            Impressora_Fiscal.Instancia = Nothing
+        End Try
+    End Sub
+
+    ''' <summary>A fiscal printer that writes down the coupon's commands and closes it as told.</summary>
+    Private Class Impressora_Gravando
+        Implements IImpressorasFiscais
+
+        Public Comandos As New List(Of String)
+        Public Resposta_Fechamento As Boolean
+        Private _Aberto As Boolean
+
+        Public Property Estado_Impressora As S9_Ambiente.Enumerador.Fiscal_Estado_ECF Implements IImpressorasFiscais.Estado_Impressora
+        Public ReadOnly Property Estado_Impressora_Valor As String = "" Implements IImpressorasFiscais.Estado_Impressora_Valor
+        Public ReadOnly Property Cupom_Aberto As Boolean Implements IImpressorasFiscais.Cupom_Aberto
+            Get
+                Return _Aberto
+            End Get
+        End Property
+        Public ReadOnly Property COO As Integer = 7 Implements IImpressorasFiscais.COO
+        Public ReadOnly Property Data_Software_Basico As Date? Implements IImpressorasFiscais.Data_Software_Basico
+        Public ReadOnly Property MFD_Adicional As String = "" Implements IImpressorasFiscais.MFD_Adicional
+        Public ReadOnly Property Data_Hora As Date = #3/5/2026# Implements IImpressorasFiscais.Data_Hora
+
+        Public Sub Abre_Cupom(CPF_CNPJ As String, Nome As String, Endereco As String) Implements IImpressorasFiscais.Abre_Cupom
+            _Aberto = True
+            Comandos.Add("Abre")
+        End Sub
+        Public Sub Vende_Item(Codigo As String, Descricao As String, Situacao_Tributaria As String, Aliquota As Decimal, Quantidade As Decimal, Valor_Unitario As Decimal, Desconto As Decimal) Implements IImpressorasFiscais.Vende_Item
+            Comandos.Add("Item " & Codigo & " " & Quantidade & " " & Valor_Unitario)
+        End Sub
+        Public Sub Totaliza_Cupom(Desconto As Decimal) Implements IImpressorasFiscais.Totaliza_Cupom
+            Comandos.Add("Totaliza " & Desconto)
+        End Sub
+        Public Sub Efetua_Forma_Pagamento(Forma As String, Valor As Decimal) Implements IImpressorasFiscais.Efetua_Forma_Pagamento
+            Comandos.Add("Paga " & Forma & " " & Valor)
+        End Sub
+        Public Function Fecha_Cupom(Mensagem As String) As Boolean Implements IImpressorasFiscais.Fecha_Cupom
+            Comandos.Add("Fecha " & Mensagem)
+            _Aberto = Not Resposta_Fechamento
+            Return Resposta_Fechamento
+        End Function
+
+        Public Function Verifica_Comunicacao(Optional Exibir_Mensagem As Boolean = True) As Boolean Implements IImpressorasFiscais.Verifica_Comunicacao
+            Return True
+        End Function
+        Public Sub Abre_Gaveta() Implements IImpressorasFiscais.Abre_Gaveta
+        End Sub
+        Public Sub Cancela_Cupom() Implements IImpressorasFiscais.Cancela_Cupom
+        End Sub
+        Public Sub Leitura_Memoria_Fiscal(Tipo As S9_Ambiente.Enumerador.Fiscal_Tipo_Imprime_MF, Data_Inicial As Date?, Data_Final As Date?, Reducao_Inicial As Integer, Reducao_Final As Integer) Implements IImpressorasFiscais.Leitura_Memoria_Fiscal
+        End Sub
+        Public Sub Gerar_Arquivo_Memoria(Arquivo As S9_Ambiente.Enumerador.Fiscal_Tipo_Leitura_MF, Por_Data As Boolean, Data_Inicial As Date?, Data_Final As Date?, Inicial As Integer, Final As Integer, Caminho As String) Implements IImpressorasFiscais.Gerar_Arquivo_Memoria
+        End Sub
+        Public Sub Gerar_Espelho_MFD(Data_Inicial As Date, Data_Final As Date, Caminho As String) Implements IImpressorasFiscais.Gerar_Espelho_MFD
+        End Sub
+        Public Function Dados_Configuracao() As Dados_Resposta_ECF Implements IImpressorasFiscais.Dados_Configuracao
+            Return Nothing
+        End Function
+        Public Sub Leitura_X() Implements IImpressorasFiscais.Leitura_X
+        End Sub
+        Public Sub Imprime_Gerencial(Indice As Integer, Linhas As IEnumerable(Of String)) Implements IImpressorasFiscais.Imprime_Gerencial
+        End Sub
+    End Class
+
     Private Shared Function Conta(Ordem As Integer, Acerto As Integer, Tipo As Tipos_Conta, Vencimento As Date) As Financeiro_Contas
         Return New Financeiro_Contas With {.Ordem = Ordem, .Ordem_Formas_Recebimento_Pagamento = Acerto,
                                            .Tipo = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipo), .Data_Vencimento = Vencimento}

@@ -30,8 +30,23 @@ Public Interface IImpressorasFiscais
 
     Sub Abre_Gaveta()
 
+    ''' <summary>Opens a fiscal coupon, naming the consumer (CPF/CNPJ, name, address) when they are given.</summary>
+    Sub Abre_Cupom(CPF_CNPJ As String, Nome As String, Endereco As String)
+
+    ''' <summary>
+    ''' Registers an item on the open coupon: its code and description, its ICMS tax situation (CST/CSOSN) and rate,
+    ''' which the printer's programmed rates take, its quantity, unit price and the discount on it (an amount).
+    ''' </summary>
+    Sub Vende_Item(Codigo As String, Descricao As String, Situacao_Tributaria As String, Aliquota As Decimal, Quantidade As Decimal, Valor_Unitario As Decimal, Desconto As Decimal)
+
     ''' <summary>Totals the open coupon with the discount (Desconto, an amount) on its subtotal.</summary>
     Sub Totaliza_Cupom(Desconto As Decimal)
+
+    ''' <summary>Registers a payment of the totalled coupon in the form of payment named (as programmed in the printer).</summary>
+    Sub Efetua_Forma_Pagamento(Forma As String, Valor As Decimal)
+
+    ''' <summary>Closes the paid coupon with the message at its foot; True when the printer closed it.</summary>
+    Function Fecha_Cupom(Mensagem As String) As Boolean
 
     ''' <summary>Cancels the open coupon, or the last one closed.</summary>
     Sub Cancela_Cupom()

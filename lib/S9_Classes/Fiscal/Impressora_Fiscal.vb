@@ -80,9 +80,25 @@ Public Class Impressora_Fiscal
         Throw New ImpressoraFiscalException(SEM_IMPRESSORA)
     End Sub
 
+    Public Sub Abre_Cupom(CPF_CNPJ As String, Nome As String, Endereco As String) Implements IImpressorasFiscais.Abre_Cupom
+        Throw New ImpressoraFiscalException(SEM_IMPRESSORA)
+    End Sub
+
+    Public Sub Vende_Item(Codigo As String, Descricao As String, Situacao_Tributaria As String, Aliquota As Decimal, Quantidade As Decimal, Valor_Unitario As Decimal, Desconto As Decimal) Implements IImpressorasFiscais.Vende_Item
+        Throw New ImpressoraFiscalException(SEM_IMPRESSORA)
+    End Sub
+
     Public Sub Totaliza_Cupom(Desconto As Decimal) Implements IImpressorasFiscais.Totaliza_Cupom
         Throw New ImpressoraFiscalException(SEM_IMPRESSORA)
     End Sub
+
+    Public Sub Efetua_Forma_Pagamento(Forma As String, Valor As Decimal) Implements IImpressorasFiscais.Efetua_Forma_Pagamento
+        Throw New ImpressoraFiscalException(SEM_IMPRESSORA)
+    End Sub
+
+    Public Function Fecha_Cupom(Mensagem As String) As Boolean Implements IImpressorasFiscais.Fecha_Cupom
+        Throw New ImpressoraFiscalException(SEM_IMPRESSORA)
+    End Function
 
     Public Sub Cancela_Cupom() Implements IImpressorasFiscais.Cancela_Cupom
         Throw New ImpressoraFiscalException(SEM_IMPRESSORA)

@@ -557,6 +557,26 @@ Public Class Classe_Configuracoes_Tela_Saida
         End Set
     End Property
 
+    ''' <summary>The message printed at the foot of the fiscal coupon.</summary>
+    Public Property FISCAL_MENSAGEM_RODAPE As String
+        Get
+            Return Ler("")
+        End Get
+        Set(value As String)
+            Gravar_Campo(value)
+        End Set
+    End Property
+
+    ''' <summary>The sale's seller is printed at the foot of the fiscal coupon.</summary>
+    Public Property FISCAL_IMPRIMIR_VENDEDOR As Boolean
+        Get
+            Return Ler(False)
+        End Get
+        Set(value As Boolean)
+            Gravar_Campo(value)
+        End Set
+    End Property
+
     Public Property FRETE_PAGO_POR As String
         Get
             Return Ler("")

@@ -49,6 +49,25 @@ Public Class Classe_Envio_Email_Ordens_Servico
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The order's extract, as its screens print it (its number, customer, date, item, details and the products and
+    ''' services of its movement with their values), as a PDF to go with the e-mail.
+    ''' </summary>
+    Public Function Extrato_Pdf() As Byte()
+        Dim Extrato As New Classe_OS_Extrato_Relatorio(Controlador_Ordem_Servico.Controlador_Movimento_Ordem_Servico.Linha.Ordem,
+                                                       Controlador_Ordem_Servico.Controlador_Configuracao_Geral)
+        Extrato.Pesquisar_Ordem_Servico(False)
+        Dim Linhas As New List(Of String) From {Ambiente.Sistema.Nome_Empresa, "Extrato da Ordem de Serviço " & Extrato.Ordem_Servico.Numero}
+        If Extrato.Cliente IsNot Nothing Then Linhas.Add("Cliente: " & Extrato.Cliente.Codigo & " - " & Extrato.Cliente.Nome)
+        If Extrato.Movimento IsNot Nothing Then Linhas.Add("Data: " & Extrato.Movimento.Data?.ToString("dd/MM/yyyy"))
+        Linhas.Add("Item: " & Extrato.Ordem_Servico.Nome_Prod_Serv)
+        Linhas.AddRange(Extrato.Detalhes().Select(Function(D) D.Key & ": " & D.Value))
+        Linhas.Add("")
+        Linhas.AddRange(Extrato.Itens.Select(Function(I) I.Codigo & "  " & I.Nome & "  " & I.Quantidade.ToString("N2") & " x " & I.Preco_Unitario.ToString("N2") & " = " & I.Preco_Total_Com_Desconto.ToString("N2")))
+        Linhas.Add("Total: " & Extrato.Itens.Sum(Function(I) I.Preco_Total_Com_Desconto).ToString("N2"))
+        Return Modulo_Relatorios.Pdf_Texto(Linhas)
+    End Function
+
     Private _Escolhidos As (Configuracao As Integer, Layout As Integer)
 
     ''' <summary>The sending was given up: the settings and layout are again those chosen before Validar filled them in.</summary>

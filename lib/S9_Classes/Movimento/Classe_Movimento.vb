@@ -809,7 +809,7 @@ Public MustInherit Class Classe_Movimento
     ''' Adds the item being entered (Controlador_Itens.Linha) to the movement's items, checked first
     ''' when Validar; an effected movement takes no more items. The totals are worked out again.
     ''' </summary>
-    Public Sub Adiciona_Prod_Serv(Validar As Boolean)
+    Public Overridable Sub Adiciona_Prod_Serv(Validar As Boolean)
         Verifica_Movimento_Nao_Efetivado()
         If Validar Then Controlador_Itens.Validar_Item(Controlador_Itens.Linha, True)
         Controlador_Itens.Lista_Adiciona_Linha(Controlador_Itens.Linha)
