@@ -93,6 +93,10 @@ Public Class Tela_Configuracao_Layout_Email
 
         ' Add any initialization after the InitializeComponent() call.
         Me.DataContext = Controlador
+        ' The kinds of e-mail, after a blank first entry (Valor 0: no kind chosen).
+        Dim Tipos As New Lista_Combo From {New Enum_Combo(0, "", "", Nothing)}
+        Tipos.AddRange(Ex_Enumeradores.Listar(Of Enumerador.Tipo_Tela_Email)(Nothing))
+        Combo_Tela.IEnum_ItemsSource = Tipos
         ' Only changes inside Grid_Conteudo count as dirty. Child screens opened later are added
         ' through Ler_Container.
         _DChecker.Container = Grid_Conteudo
