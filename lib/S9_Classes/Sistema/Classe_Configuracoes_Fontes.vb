@@ -1,4 +1,6 @@
+Imports JaltaRio_Funcoes
 Imports S9_Ambiente
+Imports S9_Ambiente.Enumerador.Layout_Configuravel
 Imports S9_Classe_Dados
 Imports S9_Excecao.Excecoes.Validacao
 
@@ -17,6 +19,27 @@ Public Class Classe_Configuracoes_Fontes
     Private Shared ReadOnly Estilos As (Fonte As String, Nome As String)() = {
         ("Normal", "Normal"), ("Negrito", "Negrito"), ("Condensada", "Condensada"), ("Titulo1", "Título 1"),
         ("Titulo2", "Título 2"), ("Extra1", "Extra 1"), ("Extra2", "Extra 2")}
+
+    ''' <summary>The names of the printers installed in this computer.</summary>
+    Public ReadOnly Property Lista_Impressoras As List(Of String)
+        Get
+            Return System.Drawing.Printing.PrinterSettings.InstalledPrinters.Cast(Of String)().ToList()
+        End Get
+    End Property
+
+    ''' <summary>The kinds of printing the fonts are for: the kinds of print layout (Tipo keeps the kind's code as text).</summary>
+    Public ReadOnly Property Lista_Tipos As List(Of Enum_Combo)
+        Get
+            Return Ex_Enumeradores.Listar(Of Enum_Tipos_Layout)(Nothing).Select(Function(T) New Enum_Combo(T.Valor, CStr(T.Codigo), T.Nome, Nothing)).ToList()
+        End Get
+    End Property
+
+    ''' <summary>The names of the fonts installed in this computer, in order.</summary>
+    Public ReadOnly Property Lista_Fontes As List(Of String)
+        Get
+            Return Windows.Media.Fonts.SystemFontFamilies.Select(Function(F) F.Source).OrderBy(Function(N) N).ToList()
+        End Get
+    End Property
 
     Public Sub Valida_Campos_Obrigatorios()
         Validar(Linha)
