@@ -275,7 +275,47 @@ Public Class PrintLayoutScreen
     End Sub
 
     Private Sub Button_Gravar_Valida_Gravacao(sender As Object, e As Valida_GravacaoEventArgs) Handles Button_Gravar.Valida_Gravacao
+        ' A layout not yet saved asks the right to include, a stored one the right to change.
+        If Not Classe_Segurancas.Consultar_Seguranca(Ambiente.Usuario_Atual.Instancia.Ordem, "Layout_Configuravel",
+                                                     If(Controlador_Layout.Linha.Ordem = 0, Classe_Segurancas.Tipo_Funcao.Inserir, Classe_Segurancas.Tipo_Funcao.Alterar),
+                                                     Button_Gravar, "", True) Then
+            e.Ocorreu_Erro = True
+            Exit Sub
+        End If
 
+        Try
+            ' The grid is written into the controller's lists first, so the fields and lines on screen are saved.
+            Converte_Lista_Itens(True)
+            Controlador_Layout.Gravar_Linha()
+
+            Grava_Log("Gravou registro: " & CStr(Controlador_Layout.Linha.Ordem) & " - " & Controlador_Layout.Linha.Nome, Funcoes_Util_Dados.Tipo_Log.Gravou)
+            _DC.Start()
+        Catch P As Campo_Obrigatorio_Branco
+            e.Ocorreu_Erro = True
+            Dim Objeto As Control = Button_Gravar
+            Select Case P.Nome_Campo
+                Case "Nome"
+                    UC_Impressao_Geral.TextBox_Nome.Mensagem_Erro = P.Message
+                    Objeto = UC_Impressao_Geral.TextBox_Nome
+                    Slider_Menu.Seleciona_UserControl(Of UserControl)(UC_Impressao_Geral, Objeto)
+                Case "Tipo de Layout"
+                    ComboBox_Tipo_Layout.Mensagem_Erro = P.Message
+                    Objeto = ComboBox_Tipo_Layout
+            End Select
+            Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", P.Message, , , False, , Tamanhos_Dialogo_Modal.Medio, , Objeto)
+        Catch Incorreto As Campo_Incorreto
+            e.Ocorreu_Erro = True
+            Dim Objeto As Control = Button_Gravar
+            If Incorreto.Nome_Campo = "Nome" Then
+                UC_Impressao_Geral.TextBox_Nome.Mensagem_Erro = Incorreto.Message
+                Objeto = UC_Impressao_Geral.TextBox_Nome
+                Slider_Menu.Seleciona_UserControl(Of UserControl)(UC_Impressao_Geral, Objeto)
+            End If
+            Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", Incorreto.Message, , , False, , Tamanhos_Dialogo_Modal.Medio, , Objeto)
+        Catch ex As Exception
+            e.Ocorreu_Erro = True
+            Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", ex.Message, Botao_Focado:=Button_Gravar)
+        End Try
     End Sub
 
 
