@@ -5,7 +5,7 @@ Imports S9_Classes.Convertes
 
 ''' <summary>
 ''' The settings of the loyalty program, the same for every branch and user: how long the points a customer earns
-''' stay valid (Validade_Pontos), kept as settings (Classe_Configuracoes_Filtros) under CONFIGURACAO_FIDELIDADE.
+''' stay valid (Validade_Pontos) and how many points make one real (Pontos_Para_Um_Real), kept as settings (Classe_Configuracoes_Filtros) under CONFIGURACAO_FIDELIDADE.
 ''' Pesquisar reads them and opens them for change (Tipo_de_Tela_Enum), Gravar writes them.
 ''' </summary>
 Public Class Classe_Configuracoes_Fidelidade
@@ -29,22 +29,41 @@ Public Class Classe_Configuracoes_Fidelidade
     ''' <summary>How long the points earned stay valid (0: not informed).</summary>
     Public Property Validade_Pontos As Decimal
         Get
-            If _Dados Is Nothing Then Return 0D
-            Dim Valor As Decimal
-            If Decimal.TryParse(CStr(If(_Dados.Valor_Campo(NameOf(Validade_Pontos), ""), "")), Globalization.NumberStyles.Number, Globalization.CultureInfo.InvariantCulture, Valor) Then Return Valor
-            Return 0D
+            Return Ler_Decimal(NameOf(Validade_Pontos))
         End Get
         Set(value As Decimal)
-            If _Dados Is Nothing Then Pesquisar("")
-            _Dados.Valor_Campo(NameOf(Validade_Pontos)) = value.ToString(Globalization.CultureInfo.InvariantCulture)
-            Envia_Propriedade_Alterada()
+            Gravar_Decimal(NameOf(Validade_Pontos), value)
         End Set
     End Property
+
+    ''' <summary>How many points make one real, for the points converted into credit and the balances' credit (0: not informed).</summary>
+    Public Property Pontos_Para_Um_Real As Decimal
+        Get
+            Return Ler_Decimal(NameOf(Pontos_Para_Um_Real))
+        End Get
+        Set(value As Decimal)
+            Gravar_Decimal(NameOf(Pontos_Para_Um_Real), value)
+        End Set
+    End Property
+
+    Private Function Ler_Decimal(Campo As String) As Decimal
+        If _Dados Is Nothing Then Return 0D
+        Dim Valor As Decimal
+        If Decimal.TryParse(CStr(If(_Dados.Valor_Campo(Campo, ""), "")), Globalization.NumberStyles.Number, Globalization.CultureInfo.InvariantCulture, Valor) Then Return Valor
+        Return 0D
+    End Function
+
+    Private Sub Gravar_Decimal(Campo As String, value As Decimal)
+        If _Dados Is Nothing Then Pesquisar("")
+        _Dados.Valor_Campo(Campo) = value.ToString(Globalization.CultureInfo.InvariantCulture)
+        Envia_Propriedade_Alterada(Campo)
+    End Sub
 
     ''' <summary>Reads the stored settings (Campos: only these fields, comma separated; empty: all).</summary>
     Public Sub Pesquisar(Campos As String)
         _Dados = New Classe_Configuracoes_Filtros(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID, 0, 0, Nome_Tela, If(Campos, ""), True)
         Envia_Propriedade_Alterada(NameOf(Validade_Pontos))
+        Envia_Propriedade_Alterada(NameOf(Pontos_Para_Um_Real))
         Tipo_de_Tela_Enum = Tipo_Tela_Enumerador.Alteracao
     End Sub
 

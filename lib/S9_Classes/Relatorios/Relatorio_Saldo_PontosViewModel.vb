@@ -23,10 +23,7 @@ Namespace Relatorios_Fidelidade.ViewModel
         Public ReadOnly Property Lista_Ordem As String() = {Por_Nome, Por_Saldo}
         Public Property Ordem As String = Por_Nome
 
-        ''' <summary>
-        ''' How many points make one real, for the credit the report shows. No setting of the loyalty program holds it
-        ''' (Classe_Configuracoes_Fidelidade keeps only the validity), so it stays 0 and the credit shown is 0.
-        ''' </summary>
+        ''' <summary>How many points make one real, for the credit the report shows: the loyalty settings' (read by Buscar).</summary>
         Public Property Pontos_Para_Um_Real As Decimal
 
         ''' <summary>Searches the balances (Pesquisar); the screen prints them when the search ends.</summary>
@@ -38,7 +35,8 @@ Namespace Relatorios_Fidelidade.ViewModel
 
         Protected Overrides Function Buscar() As IEnumerable(Of Classe_Relatorio_Fidelidade_Saldo)
             Dim Configuracoes As New Classe_Configuracoes_Fidelidade
-            Configuracoes.Pesquisar(NameOf(Configuracoes.Validade_Pontos))
+            Configuracoes.Pesquisar(NameOf(Configuracoes.Validade_Pontos) & "," & NameOf(Configuracoes.Pontos_Para_Um_Real))
+            Pontos_Para_Um_Real = Configuracoes.Pontos_Para_Um_Real
             Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
                 Return Montar_Linhas(Contexto.Set(Of Fidelidade_Pontos)().AsNoTracking(), Contexto.Set(Of Cli_For)().AsNoTracking(), Configuracoes.Validade_Pontos, Date.Today)
             End Using
