@@ -119,7 +119,7 @@ Public Class Tela_Remover_Usuarios_Ativos
         If DataGrid_Usuarios_Ativos.SelectedItems.Count = 0 Then Exit Sub
 
         ' Selected items are only ever marked; deselecting here never clears Selecionado.
-        For Each Item As View_Usuarios_Ativos In DataGrid_Usuarios_Ativos.SelectedItems
+        For Each Item As Usuarios_Ativos In DataGrid_Usuarios_Ativos.SelectedItems
             Item.Selecionado = True
         Next
 

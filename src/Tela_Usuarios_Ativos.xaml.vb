@@ -62,6 +62,27 @@ Public Class Tela_Usuarios_Ativos
 
 #End Region
 
+#Region "Desconectar Todos"
+
+    ''' <summary>
+    ''' The sessions of the system are offered for disconnection (Tela_Remover_Usuarios_Ativos). Leaving there, or
+    ''' disconnecting them all (which asks to enter again), ends this session; else the list is read again.
+    ''' </summary>
+    Private Sub B_Desconectar_Todos_Usuarios_Click(sender As Object, e As RoutedEventArgs) Handles B_Desconectar_Todos_Usuarios.Click
+
+        Dim Tela As New Tela_Remover_Usuarios_Ativos(Controlador, Controlador.Tipo_Sistema) With {.Owner = Window.GetWindow(Me)}
+        Tela.ShowDialog()
+
+        If Tela.Sair_Sistema Then
+            S9_Ambiente.Ambiente.LogOut()
+        Else
+            Remontar_Lista_Usuarios_Ativos()
+        End If
+
+    End Sub
+
+#End Region
+
 #End Region
 
 #Region "Controlador"

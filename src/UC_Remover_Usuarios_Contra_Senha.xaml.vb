@@ -21,6 +21,13 @@ Public Class UC_Remover_Usuarios_Contra_Senha
 
         Try
 
+            ' The sessions still open today are freed only with a counter-password the licence server confirms.
+            If Not S9_Classes.Classe_Usuarios_Ativos.Contra_Senha_Confere(Senha_Fornecida.Text) Then
+                Senha_Fornecida.Mensagem_Erro = "Contra-senha inválida."
+                Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", "Contra-senha inválida.", Botao_Padrao:=B_Ok)
+                Exit Sub
+            End If
+
             Dim Mensag = "Ao desconectar todos será necessário sair do sistema em todos os computadores e entrar novamente. Deseja prosseguir ?"
 
             ' Only "Não" cancels; "Não" is also the default.

@@ -79,6 +79,17 @@ Public Class Classe_Usuarios_Ativos
         Gravar_Linha()
     End Sub
 
+    ''' <summary>
+    ''' Whether the counter-password typed frees the sessions still open today: it is given for the installation's serial
+    ''' number and confirmed by the licence server.
+    ''' </summary>
+    Public Shared Function Contra_Senha_Confere(Contra_Senha As String) As Boolean
+        If String.IsNullOrWhiteSpace(Contra_Senha) Then Return False
+        Dim Geral As New Classe_Geral
+        Geral.Acha_Ordem1()
+        Return Servidor_Licencas.Confirmar(Geral.Linha.Numero_Serie_Completo, Geral.Linha.Cod_Empresa, Contra_Senha.Trim())
+    End Function
+
     ''' <summary>Removes every session of the system (Manter_Este_Computador: except this computer's).</summary>
     Public Sub Desconectar_Usuarios_Ativos(Manter_Este_Computador As Boolean)
         Dim Comando = "DELETE FROM Usuarios_Ativos WHERE Sistema = {0}"
