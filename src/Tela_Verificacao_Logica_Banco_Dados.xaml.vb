@@ -11,6 +11,7 @@ Imports Microsoft.Win32
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Markup
+Imports System.Threading.Tasks
 
 Imports Xceed.Wpf.DataGrid
 
@@ -41,7 +42,35 @@ Public Class Tela_Verificacao_Logica_Banco_Dados
 #Region "Rotinas"
 
 
+    ''' <summary>
+    ''' Runs the check chosen over the period typed (either date may be left blank) and shows what it found in its own
+    ''' screen. The screen cannot be closed meanwhile.
+    ''' </summary>
     Private Async Sub Prosseguir()
+
+        If Me._Executando OrElse Me.Controlador.Comando_Selecionado Is Nothing Then Exit Sub
+
+        Dim Data_Inicial As Date? = Me.Dt_Inicial.SelectedDate
+        Dim Data_Final As Date? = Me.Dt_Final.SelectedDate
+
+        Me._Executando = True
+        Dim Espera As New Espera_Circular
+        Modulo_Animacoes.Exibir_Tela(Espera, Tela_Raiz, Tela_Em_Si)
+
+        Try
+            Select Case Me.Controlador.Comando_Selecionado.Nome_Funcao
+                Case "Sequencias_Efetivadas_Sem_Financeiro"
+                    Dim Lista = Await Task.Run(Function() Classe_Verificacao_Logica_Banco_Dados_Erros_Existentes.Listar_Sequencias_Efetivadas_Sem_Financeiro(Data_Inicial, Data_Final))
+                    Dim Tela As New Tela_Exibir_Sequencias_Efetivadas_Sem_Financeiro(Lista)
+                    Tela.Configurar(Me.Menu_Pai, Me.Item_Anterior, "Sequências Efetivadas sem Financeiro", False)
+                    Me.Menu_Pai.Acoplar(Tela)
+            End Select
+        Catch ex As Exception
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Botao_Focado:=B_Prosseguir)
+        Finally
+            Modulo_Animacoes.Ocultar_Tela(Espera, 200)
+            Me._Executando = False
+        End Try
 
     End Sub
 
