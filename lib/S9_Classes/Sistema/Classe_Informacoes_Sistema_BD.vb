@@ -2,8 +2,9 @@ Imports System.Windows
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
-''' Controller of the system and database information screen: the screen's progress bars show
-''' while the information is being read.
+''' Controller of the system and database information screen: the program's version (system panel), the server
+''' and database of the connection (database panel); the screen's progress bars show while the information is
+''' being read.
 ''' </summary>
 Public Class Classe_Informacoes_Sistema_BD
     Inherits BindableBase
@@ -16,6 +17,28 @@ Public Class Classe_Informacoes_Sistema_BD
         Set(value As Visibility)
             SetProperty(_ExibirBarraProgresso, value)
         End Set
+    End Property
+
+    ''' <summary>The version of the program started.</summary>
+    Public ReadOnly Property Versao_Sistema As String
+        Get
+            Dim Programa = If(Reflection.Assembly.GetEntryAssembly(), GetType(Classe_Informacoes_Sistema_BD).Assembly)
+            Return Programa.GetName().Version.ToString()
+        End Get
+    End Property
+
+    ''' <summary>The server of the connection.</summary>
+    Public ReadOnly Property Servidor As String
+        Get
+            Return New System.Data.SqlClient.SqlConnectionStringBuilder(S9_Ambiente.Ambiente.Banco_Dados.Conexao_Shop9).DataSource
+        End Get
+    End Property
+
+    ''' <summary>The database of the connection.</summary>
+    Public ReadOnly Property Banco_Dados As String
+        Get
+            Return New System.Data.SqlClient.SqlConnectionStringBuilder(S9_Ambiente.Ambiente.Banco_Dados.Conexao_Shop9).InitialCatalog
+        End Get
     End Property
 
 End Class
