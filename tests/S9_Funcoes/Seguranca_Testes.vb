@@ -19,4 +19,13 @@ Public Class Seguranca_Testes
                      Classe_Segurancas.Texto_Recusa("Cli_For", Funcao.Apagar_Registro, "ANA"))
     End Sub
 
+    ''' <summary>A password stored by another computer (the program's key, not this computer's) is read here.</summary>
+    <Fact>
+    Public Sub Senha_Guardada_Em_Outro_Computador_Confere()
+        Dim Guardada_Em_Outro = "ABEiM0RVZneImaq7zN3u/w/jbNIPaoYjvFzmpnuBI6E="
+        Assert.True(Classe_Segurancas.Senha_Confere(Guardada_Em_Outro, "senha123"))
+        Assert.False(Classe_Segurancas.Senha_Confere(Guardada_Em_Outro, "senha124"))
+        Assert.Equal("senha123", JaltaRio_Funcoes.Extensoes_Criptografia_Shop8.Descriptografa_Texto2(Guardada_Em_Outro))
+    End Sub
+
 End Class

@@ -158,10 +158,9 @@ Public Class Classe_Configuracoes_Email
         Return If(Config.SSL, 465, 25)
     End Function
 
-    ''' <summary>A stored password in plain text (they are kept protected for this machine).</summary>
+    ''' <summary>A stored password in plain text (they are kept protected by Criptografa_Texto2).</summary>
     Private Shared Function Senha_Aberta(Senha_Protegida As String) As String
-        If String.IsNullOrEmpty(Senha_Protegida) Then Return ""
-        Return Encoding.UTF8.GetString(ProtectedData.Unprotect(Convert.FromBase64String(Senha_Protegida), Nothing, DataProtectionScope.LocalMachine))
+        Return JaltaRio_Funcoes.Extensoes_Criptografia_Shop8.Descriptografa_Texto2(Senha_Protegida)
     End Function
 
     ''' <summary>The SMTP client of the settings (server, port, SSL and login).</summary>

@@ -113,13 +113,12 @@ Namespace Seguranca
             End Using
         End Function
 
-        ''' <summary>Whether the typed password is the stored one (passwords are stored protected by the machine, as the password screens store them).</summary>
+        ''' <summary>Whether the typed password is the stored one (stored protected by Criptografa_Texto2, as the password screens store them).</summary>
         Public Shared Function Senha_Confere(Guardada As String, Informada As String) As Boolean
             If String.IsNullOrEmpty(Guardada) Then Return False
             Try
-                Dim Aberta = ProtectedData.Unprotect(Convert.FromBase64String(Guardada), Nothing, DataProtectionScope.LocalMachine)
-                Return Encoding.UTF8.GetString(Aberta) = Informada
-            Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is CryptographicException
+                Return JaltaRio_Funcoes.Extensoes_Criptografia_Shop8.Descriptografa_Texto2(Guardada) = Informada
+            Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is CryptographicException OrElse TypeOf ex Is ArgumentException
                 Return False
             End Try
         End Function
