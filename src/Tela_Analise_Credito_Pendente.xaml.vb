@@ -175,8 +175,8 @@ Public Class Tela_Analise_Credito_Pendente
     Private Sub Lista_Fichas_MouseDoubleClick(sender As Object, e As MouseButtonEventArgs) Handles Lista_Fichas.MouseDoubleClick
         'Se o usuário escolheu realmente uma opção na Lista
         If Lista_Fichas.SelectedItem IsNot Nothing Then
-            ' The record opens only when Verifica_Se_Clicou_Celula_Grid accepts the event.
-            If Funcoes.Verifica_Se_Clicou_Celula_Grid(e) Then
+            ' The record opens only when the double-click fell on an item of the list.
+            If Funcoes.Verifica_Se_Clicou_ListBoxItem(e) Then
                 Dim Item_Selecionado As Cli_For_Ficha_Credito
                 Item_Selecionado = Lista_Fichas.SelectedItem
                 ' Prevents a second customer screen from opening while one is already open.

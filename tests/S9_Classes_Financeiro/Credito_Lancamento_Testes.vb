@@ -1,3 +1,4 @@
+Imports System.Data.SqlClient
 Imports S9_Ambiente.Enumerador.Financeiro
 Imports S9_Classe_Dados
 Imports S9_Classes
@@ -21,6 +22,24 @@ Public Class Credito_Lancamento_Testes
         Assert.Equal(Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Efetivada), Antigo.Situacao)
         Assert.Equal(20D, Novo.Valor_Pago)
         Assert.Equal(Aberto, Novo.Situacao)
+    End Sub
+
+    ''' <summary>The entries read and written through a context over a server that is never reached.</summary>
+    Private Class Credito_Sem_Servidor
+        Inherits Classe_Financeiro_Credito_Lancamento
+        Protected Overrides Function Criar_Contexto() As S9DbContext
+            Return S9DbContext.Conectar(New SqlConnection("Data Source=sem_servidor;Initial Catalog=teste"), "")
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub Lancamento_Novo_E_Da_Conta_Fixa_De_Credito_De_Clientes_E_Fornecedores()
+        Versao_Fixa.Registrar()
+        Dim Credito As New Credito_Sem_Servidor
+        Credito.Detalhe_Plano_Contas3.Desabilita_Buscas = True
+        Credito.Nova_Linha()
+        Assert.Equal(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Plano_Contas3_Fixos.Credito_Cli_For), Credito.Detalhe_Plano_Contas3.Valor_Chave)
+        Assert.Equal(Date.Today, Credito.Linha.Data.Value)
     End Sub
 
 End Class

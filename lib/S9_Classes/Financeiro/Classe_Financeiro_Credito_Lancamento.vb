@@ -54,9 +54,11 @@ Public Class Classe_Financeiro_Credito_Lancamento
     ''' <summary>The entry is described by its service order: left blank, its description names the order (Numero_Ordem_Servico).</summary>
     Public Property Descricao_Ordem_Servico As Boolean
 
+    ''' <summary>A new entry of today, posted to the fixed credit account of customers and suppliers (the sale's and service order's credit screens set their own after it).</summary>
     Public Overrides Sub Nova_Linha()
         MyBase.Nova_Linha()
         Linha.Data = Date.Today
+        Detalhe_Plano_Contas3.Valor_Chave = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Plano_Contas3_Fixos.Credito_Cli_For)
     End Sub
 
     ''' <summary>The credit entries of the customer chosen (every customer when none) and of the branch chosen, that pass Filtro_Busca, latest first.</summary>
