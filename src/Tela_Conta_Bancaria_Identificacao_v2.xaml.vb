@@ -198,7 +198,24 @@ Public Class BankAccountIdentificationScreen
         End If
     End Sub
 
+    ''' <summary>
+    ''' Identifies the entries chosen with the accounts chosen (Controlador.Gravar); once written the screen starts
+    ''' over on the entries step, with the entries still unidentified listed again.
+    ''' </summary>
     Private Async Sub Gravar()
+        _Espera_Circular = New S9_Funcoes.Espera_Circular
+        S9_Funcoes.Modulo_Animacoes.Exibir_Tela(_Espera_Circular, Me.Tela_Raiz, Me.Tela_Em_Si, True, 50)
+        Try
+            Await System.Threading.Tasks.Task.Run(AddressOf Controlador.Gravar)
+        Catch ex As Exception
+            S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(_Espera_Circular, 50, 0, True, Sub() S9_Funcoes.Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", ex.Message))
+            Exit Sub
+        End Try
+        S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(_Espera_Circular, 50)
+        Me.Controlador.Limpar()
+        Me.Controlador.Controlador_Lancamentos_Nao_Identificados.Pesquisar()
+        _Controle_Mudar_UserControl = True
+        Me.B_Gravar.Mostrar_Gravado()
     End Sub
 
     Private Sub B_Gravar_Valida_Gravacao(sender As Object, e As JaltaRioControls.Valida_GravacaoEventArgs) Handles B_Gravar.Valida_Gravacao

@@ -2,13 +2,14 @@ Imports System.Collections.ObjectModel
 Imports S9_Ambiente
 Imports S9_Ambiente.Enumerador.Financeiro
 Imports S9_Classe_Dados
+Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
 ''' The identification of bank entries (screen BankAccountIdentificationScreen, J074): the unidentified bank entries
 ''' are searched and chosen first (Controlador_Lancamentos_Nao_Identificados, Lista_Lancamentos_Nao_Identificados_Selecionados),
 ''' then the open receivables they pay (Controlador_Financeiro_Contas, Lista_Financeiro_Contas_Selecionados), of the
-''' customer chosen (Detalhe_Cli_For). Imprimir prints the entries chosen.
+''' customer chosen (Detalhe_Cli_For). Gravar identifies them; Imprimir prints the entries chosen.
 ''' </summary>
 Public Class Classe_Financeiro_Conta_Bancaria_Identificacao_V2
     Inherits JaltaRio_Classe_Dados.BindableBase
@@ -28,7 +29,7 @@ Public Class Classe_Financeiro_Conta_Bancaria_Identificacao_V2
     End Property
 
     ''' <summary>The search of the bank entries to identify.</summary>
-    Public ReadOnly Property Controlador_Lancamentos_Nao_Identificados As New Classe_Financeiro_Contas_Bancarias_Lancamentos_V2
+    Public ReadOnly Property Controlador_Lancamentos_Nao_Identificados As New Classe_Financeiro_Contas_Bancarias_Lancamentos_V2 With {.Apenas_Nao_Identificados = True}
 
     ''' <summary>The search of the accounts the entries pay.</summary>
     Public ReadOnly Property Controlador_Financeiro_Contas As Classe_Financeiro_Contas_v2
@@ -71,6 +72,57 @@ Public Class Classe_Financeiro_Conta_Bancaria_Identificacao_V2
     ''' <summary>Drops the accounts chosen, keeping the entries.</summary>
     Public Sub Limpar_Contas_Selecionadas()
         Lista_Financeiro_Contas_Selecionados = New ObservableCollection(Of IFinanceiro_Contas)
+    End Sub
+
+    ''' <summary>
+    ''' Identifies the bank entries chosen with the accounts chosen: the entries become the customer's (Detalhe_Cli_For,
+    ''' or the one customer of the accounts when none is chosen) and pay the accounts (Identificar), in one save.
+    ''' </summary>
+    Public Sub Gravar()
+        If Lista_Lancamentos_Nao_Identificados_Selecionados.Count = 0 Then Throw New Campo_Obrigatorio_Branco("Lançamentos")
+        If Lista_Financeiro_Contas_Selecionados.Count = 0 Then Throw New Campo_Obrigatorio_Branco("Contas")
+        Dim Cli_For = If(Detalhe_Cli_For.Valor_Salvar Is Nothing OrElse Not IsNumeric(Detalhe_Cli_For.Valor_Salvar), 0, CInt(Detalhe_Cli_For.Valor_Salvar))
+        If Cli_For = 0 Then
+            Dim Clientes = Lista_Financeiro_Contas_Selecionados.Select(Function(C) C.Ordem_Cli_For).Distinct().ToList()
+            If Clientes.Count <> 1 OrElse Clientes(0) = 0 Then Throw New Campo_Incorreto("Cliente", "Escolha contas de um só cliente.")
+            Cli_For = Clientes(0)
+        End If
+        Dim Ordens_Lancamentos = Lista_Lancamentos_Nao_Identificados_Selecionados.Select(Function(L) L.Ordem).ToList()
+        Dim Ordens_Contas = Lista_Financeiro_Contas_Selecionados.Select(Function(C) C.Ordem).ToList()
+        Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+            Dim Lancamentos = Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)().Where(Function(L) Ordens_Lancamentos.Contains(L.Ordem)).ToList()
+            Dim Contas = Contexto.Set(Of Financeiro_Contas)().Where(Function(C) Ordens_Contas.Contains(C.Ordem)).ToList()
+            Identificar(Lancamentos, Contas, Cli_For)
+            Contexto.SaveChanges()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The entries become the customer Ordem_Cli_For's and their value pays the open accounts, the earliest due first,
+    ''' each as far as the value goes: an account keeps the entry that paid it (and its bank account) and is settled on
+    ''' the entry's date when paid in full.
+    ''' </summary>
+    Public Shared Sub Identificar(Lancamentos As IList(Of Financeiro_Contas_Bancarias_Lancamentos), Contas As IList(Of Financeiro_Contas), Ordem_Cli_For As Integer)
+        Dim Aberto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
+        Dim Abertas = Contas.Where(Function(C) C.Situacao = Aberto).OrderBy(Function(C) If(C.Data_Vencimento, Date.MaxValue)).ThenBy(Function(C) C.Ordem).ToList()
+        For Each Lancamento In Lancamentos.OrderBy(Function(L) If(L.Data_Emissao, Date.MaxValue)).ThenBy(Function(L) L.Ordem)
+            Lancamento.Ordem_Cli_For = Ordem_Cli_For
+            Dim Resta = Lancamento.Valor
+            For Each Conta In Abertas
+                If Resta <= 0 Then Exit For
+                Dim Parte = Math.Min(Resta, Conta.Valor_Total - Conta.Valor_Pago)
+                If Parte <= 0 Then Continue For
+                Conta.Valor_Pago += Parte
+                Resta -= Parte
+                Conta.Ordem_Lancamento_Bancario = Lancamento.Ordem
+                Conta.Ordem_Conta_Bancaria = Lancamento.Ordem_Conta_Bancaria
+                If Conta.Valor_Pago >= Conta.Valor_Total Then
+                    Conta.Valor_Total_Cobrado = Conta.Valor_Pago
+                    Conta.Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Efetivada)
+                    Conta.Data_Pagamento = If(Lancamento.Data_Emissao, Date.Today)
+                End If
+            Next
+        Next
     End Sub
 
     ''' <summary>Prints the bank entries chosen: account, dates, document, description and value, with the total.</summary>

@@ -55,6 +55,9 @@ Public Class Classe_Financeiro_Contas_Bancarias_Lancamentos_V2
 
     Public Property Filtro As New Filtros_Lancamentos
 
+    ''' <summary>Lists only the entries of no customer yet (the identification's search).</summary>
+    Public Property Apenas_Nao_Identificados As Boolean
+
     ''' <summary>The bank account of an entry being written (the cash register movement's deposit).</summary>
     Public ReadOnly Property Detalhe_Conta As New Detalhes_Sub_Tabela(Of Contas_Bancarias, Financeiro_Contas_Bancarias_Lancamentos)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
 
@@ -91,7 +94,9 @@ Public Class Classe_Financeiro_Contas_Bancarias_Lancamentos_V2
     End Sub
 
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
-        Return Filtrar(Contexto_Pesquisa.Set(Of View_Financeiro_Contas_Bancarias_Lancamentos)(), Filtro)
+        Dim Lancamentos As IQueryable(Of View_Financeiro_Contas_Bancarias_Lancamentos) = Contexto_Pesquisa.Set(Of View_Financeiro_Contas_Bancarias_Lancamentos)()
+        If Apenas_Nao_Identificados Then Lancamentos = Lancamentos.Where(Function(L) L.Ordem_Cli_For = 0)
+        Return Filtrar(Lancamentos, Filtro)
     End Function
 
     ''' <summary>The entries of Lancamentos that pass the filters, newest first.</summary>
