@@ -88,11 +88,32 @@ Partial Public Class Tela_Financeiro_Minha_Lista_Junta_Lote
 
 #Region "Action"
 #Region "Executar ação"
-    Public Overrides Sub Clicou_Executar_Acao()
+    Public Overrides Async Sub Clicou_Executar_Acao()
         ' Se tiver erro, o usuario pode corrigir ao passar o mouse em cima das celulas do grid.
         ' A unica exceção é o ao mudar a subconta. Neste caso as contas não entram na lista.
         ' Para contornar o problema, podemos juntar na baixa, pois ao alterar a subconta o user pode querer mudar 
         ' também o novo nome do caixa e depois voltar para algum caixa antigo da lista.
+        ' The slips chosen (the user's list, or the found ones selected) join the lot named in Lote_Novo_Nome.
+        Dim Cartoes = Controlador.Lista_Selecionados
+        Dim Espera As New Espera_Circular
+        Modulo_Animacoes.Exibir_Tela(Espera, Tela_Raiz, Tela_Em_Si, True, 50)
+        Dim Juntou As Boolean
+        Try
+            Juntou = Await Controlador.Controlador_Dados.Executar_Acao(Cartoes)
+        Catch ex As Exception
+            Modulo_Animacoes.Ocultar_Tela(Espera, 50, 0, True, Sub() Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message))
+            Exit Sub
+        End Try
+        Modulo_Animacoes.Ocultar_Tela(Espera, 50)
+        If Not Juntou Then
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", "Nenhum cartão em aberto foi juntado no lote.")
+            Exit Sub
+        End If
+        Controlador.Minha_Lista.Clear()
+        Observable.RemoveRange(Controlador.Lista_Filtrada, Cartoes)
+        Controlador.Lista_Filtrada_Selecionados.Clear()
+        Mostra_Esconde_Minha_Lista(True)
+        Envia_Propriedade_Alterada("Titulo_Acao")
     End Sub
 #End Region
 
