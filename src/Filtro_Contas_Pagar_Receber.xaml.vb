@@ -530,6 +530,14 @@ Public Class ContasPagarReceberLancamentoGeral
 
 		Await Task.Run(Sub() Boletos.Gerar_Boletos(Conta, Enumerador.Financeiro.Tela_De_Origem.Contas_Pagar_Receber))
 
+		' The slip's CNAB record goes in its bank account's remittance file, which the account then shows.
+		Try
+			Await Task.Run(Sub() Boletos.Gravar_Remessa())
+			Tela_Pai.Controlador.Envia_Propriedade_Alterada("Arquivo_Cnab")
+		Catch ex As Exception
+			Callback_Erro(New List(Of String) From {"Remessa CNAB: " & ex.Message})
+		End Try
+
 
 	End Sub
 

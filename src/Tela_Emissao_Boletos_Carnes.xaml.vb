@@ -225,6 +225,12 @@ Public Class Tela_Emissao_Boletos_Carnes
 
     Private Async Function Impressao_Boleto() As Task
 
+        ' The boletos of accounts print at once; the carnês are printed after their layout is chosen.
+        If _Controlador.Emissao_Boleto Then
+            Await Impressao_Carne()
+            Exit Function
+        End If
+
         Busca_Basico_Carne.Iniciar_Selecao(Of Classe_Busca_Basico_Carne)(Tela_Em_Si, Tela_Raiz, False, Botoes_Controle_Tela.Mostrar_Chanfro, False, True, True)
 
         AddHandler Busca_Basico_Carne.Selecionou_Entidade, AddressOf Busca_Basico_Carne_Selecionou_Entidade
@@ -232,9 +238,35 @@ Public Class Tela_Emissao_Boletos_Carnes
 
     End Function
 
+    ''' <summary>The slips of the accounts the filters list (as booklets on the carnês screen), with the accounts refused shown.</summary>
     Private Async Function Impressao_Carne() As Task
+        Dim Erros As New List(Of String)
+        Await Gerar_Boletos_Contas(Erros)
+        If Erros.Count > 0 Then Await Aguarde.Show("Atenção", "Ocorreram os seguintes erros:" & vbNewLine & vbNewLine & String.Join(vbNewLine, Erros))
+    End Function
 
-
+    ''' <summary>
+    ''' The slips of the accounts the filters list (Contas_Emitir), as a booklet on the carnês screen: generated
+    ''' (Classe_Gera_Boletos.Gerar_Boletos) with the screen's text and opened; the accounts refused go to Erros.
+    ''' </summary>
+    Private Async Function Gerar_Boletos_Contas(Erros As List(Of String)) As Task
+        Dim Contas = Await Task.Run(Function() _Controlador.Contas_Emitir())
+        If Contas.Count = 0 Then
+            Erros.Add("Nenhuma conta em aberto foi encontrada.")
+            Exit Function
+        End If
+        Dim Gerador As New Classe_Gera_Boletos(Sub(Recusadas) Erros.AddRange(Recusadas), Nothing, Nothing)
+        Gerador.Carne = Not _Controlador.Emissao_Boleto
+        Dim Texto = _Controlador.Texto_Boletos
+        Await Task.Run(Sub() Gerador.Gerar_Boletos(Contas, If(Gerador.Carne, Enumerador.Financeiro.Tela_De_Origem.Cadastro_Carnes, Enumerador.Financeiro.Tela_De_Origem.Contas_A_Receber), Texto))
+        If Gerador.Processados.Count = 0 Then Exit Function
+        ' The slips' CNAB records go in their bank accounts' remittance files.
+        Try
+            Await Task.Run(Sub() Gerador.Gravar_Remessa())
+        Catch ex As Exception
+            Erros.Add("Remessa CNAB: " & ex.Message)
+        End Try
+        Gerador.Abrir_Boletos()
     End Function
 
 
@@ -262,6 +294,9 @@ Public Class Tela_Emissao_Boletos_Carnes
 
             Try
 
+
+                ' The carnês print in the booklet layout the library holds, the same on a matrix printer.
+                Await Gerar_Boletos_Contas(Erros_Anteriores)
 
                 If Carne_Matricial Then
 

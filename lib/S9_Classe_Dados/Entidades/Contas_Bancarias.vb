@@ -336,4 +336,15 @@ Public Class Contas_Bancarias
         End Set
     End Property
 
+    ''' <summary>The CNAB layout (240 or 400 positions) the account's slips are registered at the bank in; 0: no remittance.</summary>
+    Private _Layout_Cnab As Integer
+    Public Property Layout_Cnab As Integer
+        Get
+            Return _Layout_Cnab
+        End Get
+        Set(value As Integer)
+            SetProperty(_Layout_Cnab, value)
+        End Set
+    End Property
+
 End Class

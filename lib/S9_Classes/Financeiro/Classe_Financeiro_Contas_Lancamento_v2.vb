@@ -250,6 +250,25 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
     End Sub
 
     ''' <summary>The database this entry works on (its connection), for the slips made from it.</summary>
+    ''' <summary>The account; its CNAB remittance file (Arquivo_Cnab) is read again with it.</summary>
+    Public Overrides Property Linha As Financeiro_Contas
+        Get
+            Return MyBase.Linha
+        End Get
+        Set(value As Financeiro_Contas)
+            MyBase.Linha = value
+            Envia_Propriedade_Alterada("Arquivo_Cnab")
+        End Set
+    End Property
+
+    ''' <summary>The file of the CNAB remittance the account's slip was sent in ("" when it was not).</summary>
+    Public ReadOnly Property Arquivo_Cnab As String
+        Get
+            If Linha Is Nothing OrElse Linha.Ordem = 0 Then Return ""
+            Return Classe_Financeiro_Contas_Boletos.Arquivo_Remessa(Linha.Ordem)
+        End Get
+    End Property
+
     Public ReadOnly Property Ambiente_Corrente As String
         Get
             Return Conexao

@@ -6,8 +6,9 @@ Imports S9_Classe_Dados
 ''' Generates the bank slips of receivables (accounts of kind Boleto or Carnê): each account's slip takes the
 ''' data of its bank account (bank, agency, account, wallet, beneficiary code, texts), of its branch (the
 ''' beneficiary) and of its customer (the payer); an account without our number gets the next one of its bank
-''' account. The slips go to Boletos.Lista_Boletos, and Abrir_Boletos prints them with the slip (or booklet)
-''' layout. Progress, problems found (Erro / Revisou_Boleto, one line per account refused) and the end
+''' account. A slip whose bank account registers its slips by CNAB (Layout_Cnab) gets its CNAB record (one per
+''' account, kept until it is sent), which Gravar_Remessa sends in the bank account's remittance file. The slips go
+''' to Boletos.Lista_Boletos, and Abrir_Boletos prints them with the slip (or booklet) layout. Progress, problems found (Erro / Revisou_Boleto, one line per account refused) and the end
 ''' (Concluido / Terminou, when some slip was made) are raised as events and handed to the callbacks given.
 ''' </summary>
 Public Class Classe_Gera_Boletos
@@ -16,8 +17,8 @@ Public Class Classe_Gera_Boletos
     Public Class Boleto_Gerado
         Public Property Ordem_Conta As Integer
         Public Property Boleto As JaltaRio_Boletos.Boleto
-        ''' <summary>The CNAB remittance record of the slip: none is made here (Nothing), the remittance files are not generated.</summary>
-        Public Property Registro_Cnab As Object
+        ''' <summary>The CNAB record of the slip; Nothing when its bank account makes no remittance.</summary>
+        Public Property Registro_Cnab As Financeiro_Contas_Cnab
     End Class
 
     Public Event Erro(Erros As List(Of String))
@@ -162,9 +163,10 @@ Public Class Classe_Gera_Boletos
 
                     Dim Slip = Montar_Boleto(CType(Codigo_Banco, JaltaRio_Boletos.Bancos), Conta, Conta_Bancaria, Filial, Cliente, Texto)
                     Slip.Calcular_Codigo_de_Barras()
+                    Dim Registro = Registro_Cnab(Contexto.Set(Of Financeiro_Contas_Cnab)(), Conta, Conta_Bancaria)
                     Contexto.SaveChanges()
                     Boletos.Lista_Boletos.Add(Slip)
-                    Processados.Add(New Boleto_Gerado With {.Ordem_Conta = Ordem, .Boleto = Slip})
+                    Processados.Add(New Boleto_Gerado With {.Ordem_Conta = Ordem, .Boleto = Slip, .Registro_Cnab = Registro})
                 Catch ex As Exception When TypeOf ex Is InvalidOperationException OrElse TypeOf ex Is ArgumentException OrElse TypeOf ex Is NotSupportedException
                     Erros.Add("Conta " & Ordem & ": " & ex.Message)
                 End Try
@@ -173,6 +175,29 @@ Public Class Classe_Gera_Boletos
         End Using
         Return Erros
     End Function
+
+    ''' <summary>
+    ''' The CNAB record of the account's slip when its bank account registers slips by CNAB (Layout_Cnab 240 or 400):
+    ''' the account's record not yet sent, else a new one in Registros; Nothing otherwise.
+    ''' </summary>
+    Public Shared Function Registro_Cnab(Registros As System.Data.Entity.IDbSet(Of Financeiro_Contas_Cnab), Conta As Financeiro_Contas, Conta_Bancaria As Contas_Bancarias) As Financeiro_Contas_Cnab
+        If Not JaltaRio_Boletos.Remessa_Cnab.Layouts.Contains(Conta_Bancaria.Layout_Cnab) Then Return Nothing
+        Dim Ordem_Conta = Conta.Ordem
+        Dim Registro = Registros.FirstOrDefault(Function(R) R.Ordem_Financeiro_Contas = Ordem_Conta AndAlso R.Numero_Remessa = 0)
+        If Registro Is Nothing Then
+            Registro = New Financeiro_Contas_Cnab With {.Ordem_Financeiro_Contas = Ordem_Conta, .Data_Geracao = Date.Now}
+            Registros.Add(Registro)
+        End If
+        Registro.Ordem_Conta_Bancaria = Conta_Bancaria.Ordem
+        Registro.Layout = Conta_Bancaria.Layout_Cnab
+        Return Registro
+    End Function
+
+    ''' <summary>Sends the CNAB records of the slips made in their bank accounts' remittance files (Classe_Financeiro_Contas_Boletos.Gravar_Remessa).</summary>
+    Public Sub Gravar_Remessa()
+        Dim Ids = Processados.Where(Function(P) P.Registro_Cnab IsNot Nothing).Select(Function(P) P.Registro_Cnab.OID).ToList()
+        If Ids.Count > 0 Then Classe_Financeiro_Contas_Boletos.Enviar_Remessa(Ids, _Conexao)
+    End Sub
 
     ''' <summary>The our number after Ultimo (its digits plus one, same length); "1" when there is none.</summary>
     Public Shared Function Proximo_Nosso_Numero(Ultimo As String) As String
