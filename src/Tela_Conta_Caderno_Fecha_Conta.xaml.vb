@@ -683,6 +683,19 @@ Public Class Tela_Conta_Caderno_Fecha_Conta
                Tamanho:=Tamanhos_Dialogo_Modal.Dialogo_Minimo,
                Botao_OK:=B_Fechar_Contas) : Exit Sub
 
+        ' The accounts are closed; the customers closed are listed in Minha Lista.
+        _Espera_Circular_Fechar_Contas = New Espera_Circular
+        Exibir_Tela(_Espera_Circular_Fechar_Contas, Tela_Raiz, Tela_Em_Si, True, 50)
+        Try
+            Await System.Threading.Tasks.Task.Run(AddressOf _Controlador.Fechar_Contas)
+        Catch ex As Exception
+            Ocultar_Tela(_Espera_Circular_Fechar_Contas, 50, 0, True, Sub() Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Botao_OK:=B_Fechar_Contas))
+            Exit Sub
+        End Try
+        Ocultar_Tela(_Espera_Circular_Fechar_Contas, 50)
+        _DC.Start()
+        If Not _Menu_Aberto Then Mostra_Esconde_Minha_Lista()
+
     End Sub
 
 #End Region

@@ -285,9 +285,28 @@ Public Class Tela_Conta_Caderno_Manutencao
         ' An empty message means validation passed and the payment screen is already open.
         If Mensagem_Validacao <> "" Then Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", Mensagem_Validacao, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Controle_De_Exibicao, Nothing, "", TextAlignment.Center, False, True, False)
     End Sub
+    ''' <summary>
+    ''' Writes the settlement of the entries chosen with the payment confirmed (Gravar_Baixa), logs it and shows its
+    ''' receipt; the entries are searched again when the receipt closes.
+    ''' </summary>
     Private Async Sub Formas_Recebimento_Confirmou()
+        Exibir_Espera_Circular()
+        Dim Gravou As Boolean
+        Try
+            Gravou = Await Controlador.Gravar_Baixa()
+        Catch ex As Exception
+            Ocultar_Espera_Circular(Sub() Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", ex.Message))
+            Exit Sub
+        End Try
+        Ocultar_Espera_Circular()
 
         Gravar_Log_Manutencao_V2()
+        If Not Gravou Then Exit Sub
+        Modulo_Animacoes.Ocultar_Tela(Me._Formas_Recebimento, 300, 0, True,
+                                      Sub() Abrir_Tela_Recibo(Sub()
+                                                                  Controlador.Pesquisar(True, False)
+                                                                  B_Buscar.Focus()
+                                                              End Sub))
     End Sub
     ''' <summary>
     ''' Desconto and Acrescimo write one entry using Valor_Baixar. Recebimento and
@@ -332,7 +351,7 @@ Public Class Tela_Conta_Caderno_Manutencao
         ' set.
         Dim Liberado_Visualizar_Saldo_Contas As Boolean = Controlador.Configuracoes_Manutencao.PERMITE_ALTERAR_INFORMACOES
         Dim Incluir_Saldo_Futuro As Boolean = Controlador.Configuracoes_Manutencao.INCLUIR_SALDO_FUTURO
-        Dim Lista As ObjectModel.ObservableCollection(Of IFinanceiro_Contas) = JaltaRio_Funcoes.Observable.ToObservableCollection(Of IFinanceiro_Contas)(Controlador.Lista_Selecionados)
+        Dim Lista As ObjectModel.ObservableCollection(Of IFinanceiro_Contas) = Controlador.Contas_Recibo()
         Dim Recibo = Controlador.Gerar_Recibo(Lista, Incluir_Saldo_Futuro, False, False)
         Dim tela_recibo As New Tela_Financeiro_Recibo(Controlador.Tela_Origem, False, Liberado_Visualizar_Saldo_Contas, False, False, Recibo, False)
         ' Attached before the screen is shown so the unload is always observed.

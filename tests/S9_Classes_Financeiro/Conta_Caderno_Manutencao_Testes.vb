@@ -19,4 +19,33 @@ Public Class Conta_Caderno_Manutencao_Testes
         Controlador.Validar_Linha()
     End Sub
 
+    <Fact>
+    Public Sub Baixa_Paga_Desconta_Acresce_Ou_Retira_Pelo_Tipo_E_Fecha_O_Que_Nada_Deve()
+        Dim Efetivada = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Efetivada)
+        Dim Novo = Function() New View_Financeiro_Contas_Busca_Conta_Caderno With {.Ordem = 5, .Valor_Base = 50D, .Valor_Pago = 10D, .Qtde_Base = 10D, .Qtde_Paga = 2D,
+                                                                                  .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)}
+        Dim Data = New Date(2026, 6, 15)
+        Dim Recebidos As New Dictionary(Of Integer, Decimal) From {{5, 40D}}
+
+        Dim Recebido = Novo()
+        Classe_Financeiro_Conta_Caderno_Manutencao_v2.Baixar_Lancamentos({Recebido}, Tipo_Baixa_Conta_Caderno.Recebimento, 0D, 0D, Recebidos, Data)
+        Assert.Equal({50D, 10D}, {Recebido.Valor_Pago, Recebido.Qtde_Paga})
+        Assert.Equal(Efetivada, Recebido.Situacao)
+        Assert.Equal(Data, Recebido.Data_Pagamento.Value)
+
+        Dim Descontado = Novo()
+        Classe_Financeiro_Conta_Caderno_Manutencao_v2.Baixar_Lancamentos({Descontado}, Tipo_Baixa_Conta_Caderno.Desconto, 15D, 0D, Recebidos, Data)
+        Assert.Equal(35D, Descontado.Valor_Base)
+        Assert.NotEqual(Efetivada, Descontado.Situacao)
+
+        Dim Acrescido = Novo()
+        Classe_Financeiro_Conta_Caderno_Manutencao_v2.Baixar_Lancamentos({Acrescido}, Tipo_Baixa_Conta_Caderno.Acrescimo, 5D, 0D, Recebidos, Data)
+        Assert.Equal(55D, Acrescido.Valor_Base)
+
+        Dim Retirado = Novo()
+        Classe_Financeiro_Conta_Caderno_Manutencao_v2.Baixar_Lancamentos({Retirado}, Tipo_Baixa_Conta_Caderno.Sangria_Valor_Cliente_Nao_Recebeu, 0D, 8D, Recebidos, Data)
+        Assert.Equal({10D, 2D}, {Retirado.Valor_Base, Retirado.Qtde_Base})
+        Assert.Equal(Efetivada, Retirado.Situacao)
+    End Sub
+
 End Class

@@ -9,6 +9,7 @@ Imports S9_Utilitarios_Dados
 ''' Data_Type_Fechamento 2; the customer's own otherwise, 1), and what the close makes: the receivables (Gerar_Receber,
 ''' due on Vencimento), their description, chart of accounts and kind, the exit of the bank account (Gerar_Saida) and
 ''' the exit operation. The chart of accounts, operation and bank account start from the settings (Configuracoes).
+''' Fechar_Contas closes them, listing each customer's close in Lista_Fechamentos.
 ''' </summary>
 Public Class Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2
     Inherits JaltaRio_Classe_Dados.BindableBase
@@ -141,6 +142,87 @@ Public Class Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2
             Return Detalhe_Operacoes.Valor_Chave
         End Get
     End Property
+
+    Private _Lista_Fechamentos As New List(Of Linha_Fechamento_Conta_Caderno)
+    ''' <summary>The customers' accounts closed by the last close.</summary>
+    Public Property Lista_Fechamentos As List(Of Linha_Fechamento_Conta_Caderno)
+        Get
+            Return _Lista_Fechamentos
+        End Get
+        Set(value As List(Of Linha_Fechamento_Conta_Caderno))
+            SetProperty(_Lista_Fechamentos, value)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Closes the tab accounts of the filters: the open entries bought in the period (Data_Compras_De to Data_Compras_Ate)
+    ''' are valued at the price table chosen and each customer's become his receivable (Fechar), in one save; the customers
+    ''' closed go to Lista_Fechamentos.
+    ''' </summary>
+    Public Sub Fechar_Contas()
+        Dim Aberto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
+        Dim De = Data_Compras_De.Value.Date, Ate = Data_Compras_Ate.Value.Date.AddDays(1)
+        Dim Tabela = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Filtro.Detalhe_Tabela_Preco)
+        Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+            Dim Lancamentos = Filtro.Filtrar(Contexto.Set(Of View_Financeiro_Contas_Busca_Conta_Caderno)()).
+                Where(Function(L) L.Situacao = Aberto AndAlso L.Data_Emissao >= De AndAlso L.Data_Emissao < Ate).ToList()
+            Dim Produtos = Lancamentos.Select(Function(L) L.Ordem_Prod_Serv).Where(Function(P) P <> 0).Distinct().ToList()
+            Dim Precos = Contexto.Set(Of Prod_Serv_Precos)().AsNoTracking().Where(Function(P) P.Ordem_Tabela_Preco = Tabela AndAlso Produtos.Contains(P.Ordem_Prod_Serv)).
+                ToList().GroupBy(Function(P) P.Ordem_Prod_Serv).ToDictionary(Function(G) G.Key, Function(G) G.First().Preco)
+            Dim Contas = Fechar(Lancamentos, Precos, Date.Today)
+            Contexto.Set(Of Financeiro_Contas)().AddRange(Contas)
+            Contexto.SaveChanges()
+            Dim Ordens_Clientes = Contas.Select(Function(C) C.Ordem_Cli_For).ToList()
+            Dim Clientes = Contexto.Set(Of Cli_For)().AsNoTracking().Where(Function(C) Ordens_Clientes.Contains(C.Ordem)).ToDictionary(Function(C) C.Ordem)
+            Lista_Fechamentos = Contas.Select(Function(C) New Linha_Fechamento_Conta_Caderno With {
+                .Cliente_Codigo = If(Clientes.ContainsKey(C.Ordem_Cli_For), Clientes(C.Ordem_Cli_For).Codigo, ""),
+                .Cliente_Nome = If(Clientes.ContainsKey(C.Ordem_Cli_For), Clientes(C.Ordem_Cli_For).Nome, ""),
+                .Conta_Cliente_Codigo = C.Ordem.ToString(), .Conta_Cliente_Ordem = C.Ordem, .Total_Valor_Conta = C.Valor_Total,
+                .Total_Peso_Conta = Lancamentos.Where(Function(L) L.Ordem_Cli_For = C.Ordem_Cli_For).Sum(Function(L) If(L.Tipo_Operacao = "E", -1D, 1D) * L.Qtde_Base)}).ToList()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The receivables of the open entries given, one a customer: the entries of a product with a price in Precos are
+    ''' valued at it first (Classe_Financeiro_Conta_Caderno_Atualizar_Valores_v2.Atualizar_Valor); the account is of
+    ''' what they leave open (Classe_Financeiro_Conta_Caderno_v2.Saldo), of the kind, chart of accounts and description
+    ''' chosen, due on Vencimento (else, with the screen's closing day, on that day of the month after the period; else
+    ''' at the period's end). The entries are paid in full on Data and closed; a customer whose balance is not above
+    ''' zero gets no account.
+    ''' </summary>
+    Public Function Fechar(Lancamentos As IList(Of View_Financeiro_Contas_Busca_Conta_Caderno), Precos As IDictionary(Of Integer, Decimal), Data As Date) As List(Of Financeiro_Contas)
+        Dim Contas As New List(Of Financeiro_Contas)
+        Dim Efetivada = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Efetivada)
+        Dim Plano = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Plano_Contas3)
+        Dim Tipo = Classe_Financeiro_Contas_Filtros_v2.Codigo(If(Tipo_Parcelamento, Tipos_Conta.Carteira))
+        Dim Fim = If(Data_Compras_Ate, Data).Date
+        Dim Vence As Date = If(Vencimento, Fim)
+        If Not Vencimento.HasValue AndAlso Data_Type_Fechamento = 2 AndAlso Dia_Fechamento_Conta.HasValue Then
+            Dim Mes = Fim.AddMonths(1)
+            Vence = New Date(Mes.Year, Mes.Month, Math.Max(1, Math.Min(Dia_Fechamento_Conta.Value, Date.DaysInMonth(Mes.Year, Mes.Month))))
+        End If
+        For Each Cliente In Lancamentos.GroupBy(Function(L) L.Ordem_Cli_For)
+            For Each Lancamento In Cliente.Where(Function(L) Precos.ContainsKey(L.Ordem_Prod_Serv))
+                Classe_Financeiro_Conta_Caderno_Atualizar_Valores_v2.Atualizar_Valor(Lancamento, Precos(Lancamento.Ordem_Prod_Serv))
+            Next
+            Dim Valor = Classe_Financeiro_Conta_Caderno_v2.Saldo(Cliente)
+            If Valor <= 0 Then Continue For
+            Contas.Add(New Financeiro_Contas With {
+                .Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber),
+                .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto),
+                .Tipo = Tipo, .Tipo_Conta = Tipo, .Tela_Origem = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_De_Origem.Conta_Caderno),
+                .Ordem_Cli_For = Cliente.Key, .Ordem_Filial = Cliente.First().Ordem_Filial, .Ordem_Plano_Contas3 = Plano,
+                .Ordem_Vendedor1 = Cliente.First().Ordem_Vendedor1, .Descricao = Descricao,
+                .Data_Emissao = Data, .Data_Vencimento = Vence, .Valor_Base = Valor, .Valor_Total = Valor})
+            For Each Lancamento In Cliente
+                Lancamento.Valor_Pago = Lancamento.Valor_Base
+                Lancamento.Qtde_Paga = Lancamento.Qtde_Base
+                Lancamento.Data_Pagamento = Data
+                Lancamento.Situacao = Efetivada
+            Next
+        Next
+        Return Contas
+    End Function
 
     ''' <summary>Puts the chart of accounts, operation and bank account of the settings into the close.</summary>
     Public Sub Carregar_Configuracoes()

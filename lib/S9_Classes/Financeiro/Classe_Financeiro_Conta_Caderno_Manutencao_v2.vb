@@ -240,6 +240,88 @@ Public Class Classe_Financeiro_Conta_Caderno_Manutencao_v2
         Next
     End Sub
 
+    ''' <summary>
+    ''' Writes the settlement confirmed on the payment screen (Formas_Recebimento_Pagamento), in one save: the entries
+    ''' chosen by its kind (Baixar_Lancamentos), the payment with its cheques, card slips and instalments (and the
+    ''' accounts they make) and its bank-account amount as a bank entry. True when some entry was settled.
+    ''' </summary>
+    Public Function Gravar_Baixa() As Task(Of Boolean)
+        Dim Formas = Formas_Recebimento_Pagamento
+        Formas.Ratear_Valores()
+        Dim Ordens = Lista_Selecionados.Select(Function(L) L.Ordem).ToList()
+        Dim Recebidos = Formas.Lista_Informacoes_Contas.GroupBy(Function(I) I.Ordem_Conta).ToDictionary(Function(G) G.Key, Function(G) G.Sum(Function(I) I.Valor_Recebido))
+        Dim Tipo = Tipo_Baixa, Valor = Valor_Baixar, Quantidade = Quantidade_Movida
+        Dim Plano = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Plano_Contas3)
+        Dim Data = If(Formas.Data_Recebimento_Pagamento, Date.Today)
+        Return Task.Run(
+            Function()
+                Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+                    Dim Lancamentos = Contexto.Set(Of View_Financeiro_Contas_Busca_Conta_Caderno)().Where(Function(L) Ordens.Contains(L.Ordem)).ToList()
+                    If Lancamentos.Count = 0 Then Return False
+                    Baixar_Lancamentos(Lancamentos, Tipo, Valor, Quantidade, Recebidos, Data)
+                    Dim Primeiro = Lancamentos.First()
+                    Dim Registro = Formas.Linha
+                    If Registro.Ordem_Cli_For = 0 Then Registro.Ordem_Cli_For = Primeiro.Ordem_Cli_For
+                    Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Add(Registro)
+                    Dim Bancario = Classe_Financeiro_Contas_Manutencao_v2.Lancamento_Bancario(Formas, Primeiro.Ordem_Cli_For, Primeiro.Ordem_Filial, Data, Primeiro.Descricao, Tela_Origem)
+                    If Bancario IsNot Nothing Then Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)().Add(Bancario)
+                    Contexto.SaveChanges()
+                    Dim Formas_Contas = Formas.Controlador_Cheques.Lista_Formas_Contas.Concat(Formas.Controlador_Cartoes.Lista_Formas_Contas).
+                                        Concat(Formas.Controlador_Parcelamento.Lista_Formas_Contas).ToList()
+                    For Each Forma In Formas_Contas
+                        Forma.Ordem_Formas_Recebimento_Pagamento = Registro.Ordem
+                        If Forma.Ordem_Cli_For = 0 Then Forma.Ordem_Cli_For = Registro.Ordem_Cli_For
+                        Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)().Add(Forma)
+                        Contexto.Set(Of Financeiro_Contas)().Add(Formas.Conta_Da_Forma(Forma, Classe_Financeiro_Contas_Filtros_v2.Codigo(Formas.Tipo_Recebimento_Pagamento),
+                                                                                     Primeiro.Descricao, Forma.Ordem_Cli_For, Primeiro.Ordem_Filial, Plano,
+                                                                                     Primeiro.Ordem_Vendedor1, Primeiro.Ordem_Vendedor2, Data, Tela_Origem))
+                    Next
+                    Contexto.SaveChanges()
+                End Using
+                Return True
+            End Function)
+    End Function
+
+    ''' <summary>
+    ''' The entries settled by the kind Tipo: a receipt or a tab exit pays each by what the payment gave it (Recebidos,
+    ''' by the entry's Ordem), the quantity paid following in proportion; a discount lowers and an addition raises each
+    ''' entry's value by Valor; a withdrawal of what the customer did not receive takes Quantidade out of each entry,
+    ''' with its value at the entry's unit value. An entry left with nothing open is closed on Data.
+    ''' </summary>
+    Public Shared Sub Baixar_Lancamentos(Lancamentos As IList(Of View_Financeiro_Contas_Busca_Conta_Caderno), Tipo As Tipo_Baixa_Conta_Caderno, Valor As Decimal,
+                                         Quantidade As Decimal, Recebidos As IDictionary(Of Integer, Decimal), Data As Date)
+        For Each Lancamento In Lancamentos
+            Select Case Tipo
+                Case Tipo_Baixa_Conta_Caderno.Desconto
+                    Lancamento.Valor_Base -= Valor
+                Case Tipo_Baixa_Conta_Caderno.Acrescimo
+                    Lancamento.Valor_Base += Valor
+                Case Tipo_Baixa_Conta_Caderno.Sangria_Valor_Cliente_Nao_Recebeu
+                    If Lancamento.Qtde_Base <> 0 Then Lancamento.Valor_Base -= Math.Round(Lancamento.Valor_Base * Quantidade / Lancamento.Qtde_Base, 2)
+                    Lancamento.Qtde_Base -= Quantidade
+                Case Else
+                    Dim Recebido As Decimal
+                    If Recebidos.TryGetValue(Lancamento.Ordem, Recebido) Then Lancamento.Valor_Pago += Recebido
+                    Lancamento.Qtde_Paga = If(Lancamento.Valor_Base = 0, Lancamento.Qtde_Base, Math.Min(Lancamento.Qtde_Base, Math.Round(Lancamento.Qtde_Base * Lancamento.Valor_Pago / Lancamento.Valor_Base, 2)))
+            End Select
+            If Lancamento.Valor_Pago >= Lancamento.Valor_Base Then
+                Lancamento.Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Efetivada)
+                Lancamento.Data_Pagamento = Data
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The entries settled as the accounts a receipt lists: each with its customer, description and date, of the value
+    ''' the settlement gave it.
+    ''' </summary>
+    Public Function Contas_Recibo() As ObservableCollection(Of IFinanceiro_Contas)
+        Dim Contas = Lista_Selecionados.Select(Function(L) CType(New Financeiro_Contas With {
+            .Ordem = L.Ordem, .Ordem_Cli_For = L.Ordem_Cli_For, .Descricao = L.Descricao, .Data_Vencimento = L.Data_Emissao,
+            .Valor_Total = Formas_Recebimento_Pagamento.Lista_Informacoes_Contas.Where(Function(I) I.Ordem_Conta = L.Ordem).Sum(Function(I) I.Valor_Conta)}, IFinanceiro_Contas))
+        Return New ObservableCollection(Of IFinanceiro_Contas)(Contas)
+    End Function
+
     ''' <summary>The receipt of the entries settled.</summary>
     Public Function Gerar_Recibo(Contas As ObservableCollection(Of IFinanceiro_Contas), Incluir_Saldo_Futuro As Boolean,
                                  Optional Editavel As Boolean = False, Optional Obriga_Imprimir As Boolean = False) As Classe_Financeiro_Recibos

@@ -1,0 +1,35 @@
+Imports S9_Ambiente.Enumerador.Financeiro
+Imports S9_Classe_Dados
+Imports S9_Classes
+Imports Xunit
+
+Public Class Conta_Caderno_Fechamento_Testes
+
+    <Fact>
+    Public Sub Fechamento_Faz_Uma_Conta_A_Receber_Por_Cliente_E_Fecha_Os_Lancamentos()
+        Dim Aberto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
+        Dim Fechamento As New Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2 With {
+            .Data_Compras_Ate = New Date(2026, 6, 30), .Descricao = "Conta de junho", .Tipo_Parcelamento = Tipos_Conta.Boleto, .Data_Type_Fechamento = 2, .Dia_Fechamento_Conta = 10}
+        Fechamento.Detalhe_Plano_Contas3.Desabilita_Buscas = True
+        Fechamento.Detalhe_Plano_Contas3.Valor_Salvar = 9
+        Dim Pao As New View_Financeiro_Contas_Busca_Conta_Caderno With {.Ordem_Cli_For = 7, .Ordem_Filial = 1, .Tipo_Operacao = "S", .Ordem_Prod_Serv = 3, .Qtde_Base = 10D, .Valor_Base = 5D, .Situacao = Aberto}
+        Dim Leite As New View_Financeiro_Contas_Busca_Conta_Caderno With {.Ordem_Cli_For = 7, .Ordem_Filial = 1, .Tipo_Operacao = "S", .Valor_Base = 40D, .Valor_Pago = 10D, .Situacao = Aberto}
+        Dim Devolucao As New View_Financeiro_Contas_Busca_Conta_Caderno With {.Ordem_Cli_For = 7, .Ordem_Filial = 1, .Tipo_Operacao = "E", .Valor_Base = 6D, .Situacao = Aberto}
+        Dim Credor As New View_Financeiro_Contas_Busca_Conta_Caderno With {.Ordem_Cli_For = 8, .Tipo_Operacao = "E", .Valor_Base = 2D, .Situacao = Aberto}
+
+        Dim Contas = Fechamento.Fechar({Pao, Leite, Devolucao, Credor}, New Dictionary(Of Integer, Decimal) From {{3, 0.8D}}, New Date(2026, 7, 1))
+
+        Dim Conta = Assert.Single(Contas)
+        Assert.Equal(8D + 30D - 6D, Conta.Valor_Total)
+        Assert.Equal({7, 1, 9}, {Conta.Ordem_Cli_For, Conta.Ordem_Filial, Conta.Ordem_Plano_Contas3})
+        Assert.Equal(Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Boleto), Conta.Tipo)
+        Assert.Equal(New Date(2026, 7, 10), Conta.Data_Vencimento.Value)
+        Assert.Equal({Aberto, "Conta de junho"}, {Conta.Situacao, Conta.Descricao})
+        Assert.All({Pao, Leite, Devolucao}, Sub(L)
+                                                Assert.Equal(Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Efetivada), L.Situacao)
+                                                Assert.Equal(L.Valor_Base, L.Valor_Pago)
+                                            End Sub)
+        Assert.Equal(Aberto, Credor.Situacao)
+    End Sub
+
+End Class
