@@ -44,7 +44,15 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
         End Set
     End Property
     ''' <summary>The bank's charges of a discount or custody, in money and in percent of the titles.</summary>
+    Private _Valor_Taxa_Reais As Decimal
     Public Property Valor_Taxa_Reais As Decimal
+        Get
+            Return _Valor_Taxa_Reais
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Valor_Taxa_Reais, value)
+        End Set
+    End Property
     Public Property Valor_Taxa_Porcentagem As Decimal
     ''' <summary>The description of the entries the operation posts.</summary>
     Public Property Descricao_Historico As String
@@ -160,7 +168,7 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
                 Forma.Ordem_Formas_Recebimento_Pagamento = Registro.Ordem
                 If Forma.Ordem_Cli_For = 0 Then Forma.Ordem_Cli_For = Registro.Ordem_Cli_For
                 Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)().Add(Forma)
-                Dim Conta = Formas.Conta_Da_Forma(Forma, Primeira.Pagar_Receber, Primeira.Descricao, Forma.Ordem_Cli_For, Primeira.Ordem_Filial,
+                Dim Conta = Formas.Conta_Da_Forma(Forma, Classe_Financeiro_Contas_Filtros_v2.Codigo(Formas.Tipo_Recebimento_Pagamento), Primeira.Descricao, Forma.Ordem_Cli_For, Primeira.Ordem_Filial,
                                                   Primeira.Ordem_Plano_Contas3, Primeira.Ordem_Vendedor1, Primeira.Ordem_Vendedor2, Data, Tela_Origem)
                 Conta.Ordem_Financeiro_Relacao = Primeira.Ordem
                 Contas.Add(Conta)
