@@ -113,10 +113,20 @@ Partial Public Class TelaAcoplavelAuxiliar
     End Sub
 
     ''' <summary>
-    ''' Started without Await from the click and from F2. Exceptions thrown here leave the rest of
-    ''' the method unrun.
+    ''' Started without Await from the click and from F2; what fails is shown in a dialog.
     ''' </summary>
     Private Async Sub Retirar_Titulos_Protesto()
+        Try
+            Await Retirar_Titulos_Protesto_Escolhidos()
+        Catch ex As Exception
+            Exibir_Dialogo("Atenção!", ex.Message, B_Retirar_Protesto,, TextAlignment.Center)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Exceptions thrown here leave the rest of the method unrun.
+    ''' </summary>
+    Private Async Function Retirar_Titulos_Protesto_Escolhidos() As System.Threading.Tasks.Task
 
         Dim Protesto_Em_Cartorio As Boolean
 
@@ -168,10 +178,6 @@ Partial Public Class TelaAcoplavelAuxiliar
 
                 If _Result > 0 Then
 
-                    ' This check runs on every success, even when no email is sent, and only after
-                    ' the protest has already been withdrawn. If it throws, the success message,
-                    ' the install log and the screen reset below are all skipped.
-                    If Not IO.Directory.Exists(Controlador.Filial_Busca.Configuracao_Email_Retirar_Titulo.Email_Pasta_Anexo_Boletos) Then Throw New System.Exception("A pasta anexos do layout não existe, favor verificar!")
 
                     Dim _Filial As Filiais = Ambiente.Filial_Atual.Instancia
                     ' The sender name comes from the branch of the "OUTROS" address complement, or
@@ -182,6 +188,11 @@ Partial Public Class TelaAcoplavelAuxiliar
                     If _Endereco IsNot Nothing Then _Filial = _Endereco.Filial
 
                     If Check_Enviar_Email.IsChecked Then
+
+                        ' The attachments folder of the layout is needed only to send the e-mail. It is checked after the
+                        ' protest has already been withdrawn; if it throws, the success message, the install log and the
+                        ' screen reset below are all skipped.
+                        If Not IO.Directory.Exists(Controlador.Filial_Busca.Configuracao_Email_Retirar_Titulo.Email_Pasta_Anexo_Boletos) Then Throw New System.Exception("A pasta anexos do layout não existe, favor verificar!")
 
                         'Busca o email do cliente
                         Controlador.Buscar_Email()
@@ -247,7 +258,7 @@ Partial Public Class TelaAcoplavelAuxiliar
 
         End If
 
-    End Sub
+    End Function
 
 #End Region
 

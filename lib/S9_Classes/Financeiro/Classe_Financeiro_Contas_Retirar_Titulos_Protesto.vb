@@ -35,10 +35,22 @@ Public Class Classe_Financeiro_Contas_Retirar_Titulos_Protesto
         End Get
     End Property
 
-    ''' <summary>The code of the group of account kinds searched (Tipos_De_Conta_Grupo).</summary>
+    ''' <summary>
+    ''' The code of the group of account kinds of the titles (Tipos_De_Conta_Grupo): the group of the search's settings
+    ''' when it is one of receivables (of customers or of cards); else the titles chosen decide, when all are
+    ''' receivables: of cards when all are card slips, of customers otherwise.
+    ''' </summary>
     Public ReadOnly Property Tipo_Conta As String
         Get
-            Return Convert.ToString(Pesquisa_Filtro.Controlador_Financeiro_Contas_Filtros_Configuracoes.Tipos_De_Conta)
+            Dim Configurado = Convert.ToString(Pesquisa_Filtro.Controlador_Financeiro_Contas_Filtros_Configuracoes.Tipos_De_Conta)
+            Dim Clientes = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_De_Conta_Grupo.Receber_Cliente)
+            Dim Cartoes = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_De_Conta_Grupo.Receber_Cartao_Credito)
+            If Configurado = Clientes OrElse Configurado = Cartoes Then Return Configurado
+            Dim Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber)
+            Dim Escolhidos = If(Lista_Contas_Retirar_Protesto, New ObservableCollection(Of View_Financeiro_Contas_Busca)).Where(Function(C) C.Selecionado).ToList()
+            If Escolhidos.Count = 0 OrElse Escolhidos.Any(Function(C) C.Pagar_Receber <> Receber) Then Return Configurado
+            Dim Codigos_Cartao = Classe_Financeiro_Contas_Filtros_v2.Codigos_Cartao()
+            Return If(Escolhidos.All(Function(C) Codigos_Cartao.Contains(C.Tipo)), Cartoes, Clientes)
         End Get
     End Property
 
