@@ -194,9 +194,16 @@ Public Class Tela_Cobranca_Manutencao
         Dim _Dialogo As New Dialogo(Me.Tela_Raiz, Container_Desabilitar, "Atenção",
                                     "Esta operação não poderá ser desfeita. Deseja suspender esta cobrança?",
                                     New String() {"Sim", "Não"}, New String() {"Estilo_Botao_Apagar", "Estilo_Botao_Busca"}, False, "Não")
-        AddHandler _Dialogo.Dialogo_Concluido, Sub(d, args)
+        AddHandler _Dialogo.Dialogo_Concluido, Async Sub(d, args)
                                                    Select Case args.Botao_Clicado
                                                        Case "Sim"
+                                                           ' The collection of the accounts chosen ends; the caller refreshes and closes its step.
+                                                           Try
+                                                               Await Me.Controlador.Suspender_Cobranca(Me.Contas_Selecionadas.ToList())
+                                                               Callback_Confirmacao()
+                                                           Catch ex As Exception
+                                                               Dialogo.Exibir(Me.Tela_Raiz, Container_Desabilitar, "Atenção", ex.Message, Tamanho:=Tamanhos_Dialogo_Modal.Medio)
+                                                           End Try
                                                        Case "Não"
                                                            Callback_Negacao()
                                                            d.BOrigem.Focus()
@@ -308,8 +315,9 @@ Public Class Tela_Cobranca_Manutencao
     End Sub
 
 
-    Private Async Sub Alterou_Selecao_Grid()
-
+    ''' <summary>The accounts chosen in the grid, of one customer, become the controller's choice with their summary.</summary>
+    Private Sub Alterou_Selecao_Grid()
+        Selecionar_Contas()
     End Sub
 
     Private Sub B_Pegar_Cobranca_Click(sender As Object, e As RoutedEventArgs) Handles B_Pegar_Cobranca.Click

@@ -15,9 +15,10 @@ Partial Public Class UC_Passo_Email
         Try
             Await Controlador.Enviar_Email
 
-            Await _Tela_Pai.Controlador.Pesquisar_Contas_Em_Cobranca()
-
             Modulo_Animacoes.Ocultar_Tela(Tela_Espera)
+
+            Gravar_Log()
+            Voltar_Apos_Sucesso()
 
         Catch ex As Exception
             ' The error dialog opens only after the 300 ms hide completes.

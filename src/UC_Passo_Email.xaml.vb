@@ -221,12 +221,12 @@ Public Class UC_Passo_Email
             ' whole flow here and is reported by the Campo_Obrigatorio_Branco handler below.
             Controlador.Validar_Dados()
 
-            ' The step is recorded only when the layout screen raises Gravar_Layout. If that
-            ' screen closes without saving, the "cancelled" message is shown and nothing is
-            ' recorded.
+            ' The e-mail is sent and the step recorded only when the layout screen raises
+            ' Gravar_Layout. If that screen closes without saving, the "cancelled" message is shown
+            ' and nothing is recorded.
             Enviar_Email(Async Function()
 
-                             Confirmar()
+                             Btn_Enviar_Email_Click(Nothing, Nothing)
 
                          End Function)
 

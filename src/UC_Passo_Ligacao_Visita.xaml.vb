@@ -79,7 +79,18 @@ Public Class UC_Passo_Ligacao_Visita
     End Sub
 #End Region
 
+    ''' <summary>
+    ''' Takes the step on the accounts chosen with the history typed, then confirms it with the contract web service;
+    ''' a refusal of the service is shown before the screen closes.
+    ''' </summary>
     Private Async Sub Confirmar_Passo_Ligacao_Visita()
+        Try
+            Await Controlador_Tela.Confirmar_Passo()
+        Catch ex As Exception
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Tamanho:=Tamanhos_Dialogo_Modal.Pequeno, Retorno_Foco:=B_Confirmar_Passo_Ligacao_Visita)
+            Exit Sub
+        End Try
+
         Dim _Controle As New Classe_Controle_Contas
         Dim _Contratos As New List(Of String)
 
@@ -102,6 +113,10 @@ Public Class UC_Passo_Ligacao_Visita
             Else
                 S9_Funcoes.WS_E_Mail.Envia_E_Mail_Boleto(Controlador_Tela.Contrato)
             End If
+            Voltar_Apos_Sucesso()
+        Else
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", "O passo foi gravado, mas o serviço de contratos não confirmou o contrato " & Controlador_Tela.Contrato & ".",
+                           Tamanho:=Tamanhos_Dialogo_Modal.Pequeno, CallBack:=Sub() Voltar_Apos_Sucesso())
         End If
     End Sub
 

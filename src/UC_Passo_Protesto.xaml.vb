@@ -6,18 +6,18 @@ Partial Public Class UC_Passo_Protesto
 #Region "Variáveis"
 
     ' The collection screen (Tela_Cobranca_Manutencao) that opened this panel; its Controlador holds the accounts chosen.
-    Private ReadOnly _Tela_Pai As Object
+    Private ReadOnly _Tela_Pai As Tela_Cobranca_Manutencao
 
 #End Region
 
-    Public Sub New(Tela_Cobranca As Object)
+    Public Sub New(Tela_Cobranca As Tela_Cobranca_Manutencao)
         InitializeComponent()
         _Tela_Pai = Tela_Cobranca
     End Sub
 
     Private ReadOnly Property Controlador As Classe_Cobranca_Manutencao
         Get
-            Return CType(_Tela_Pai.Controlador, Classe_Cobranca_Manutencao)
+            Return _Tela_Pai.Controlador
         End Get
     End Property
 

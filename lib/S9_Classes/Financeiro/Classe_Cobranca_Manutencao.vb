@@ -322,6 +322,15 @@ Public Class Classe_Cobranca_Manutencao
         Return Task.Run(Sub() Concluir_Passos(Lista, Historico))
     End Function
 
+    ''' <summary>
+    ''' Suspends the collection of the accounts given: their open steps are closed with the suspension as history and no
+    ''' next step is opened, so the accounts leave the collection (they are not put into it again).
+    ''' </summary>
+    Public Function Suspender_Cobranca(Contas As IEnumerable(Of View_Financeiro_Cobranca_Passos)) As Task
+        Dim Lista = If(Contas, Enumerable.Empty(Of View_Financeiro_Cobranca_Passos)()).ToList()
+        Return Task.Run(Sub() Concluir_Passos(Lista, "Cobrança suspensa.", True))
+    End Function
+
 #End Region
 
 #Region "Pending collections search"

@@ -79,15 +79,23 @@ Public Class Classe_Cobranca_Manutencao_Passo_Email
         Email_Cliente = ""
         Confimou_Sem_Enviar = False
         Lista_Contatos_Cli_For = New ObservableCollection(Of Cli_For_Contatos)
-        Dim Codigo = Classe_Configuracoes_Email_Layout.Codigo_Tipo(Enumerador.Tipo_Tela_Email.Envio_Cobranca)
         Using Contexto = Classe_Cobranca_Manutencao.Conectar()
-            Lista_Layouts = Contexto.Set(Of Configuracoes_Email_Layout)().AsNoTracking().Where(Function(L) L.Codigo_Configuracao = Codigo).OrderBy(Function(L) L.Nome_Configuracao).ToList()
+            Lista_Layouts = Layouts_Cobranca(Contexto)
             Lista_Configuracoes = Contexto.Set(Of Configuracoes_Email)().AsNoTracking().OrderBy(Function(C) C.Ordem).ToList()
         End Using
         Envia_Propriedade_Alterada("Lista_Layouts")
         Envia_Propriedade_Alterada("Lista_Configuracoes")
         If Ordem_Configuracao_Email = 0 AndAlso Lista_Configuracoes.Count > 0 Then Ordem_Configuracao_Email = Lista_Configuracoes(0).Ordem
     End Sub
+
+    ''' <summary>
+    ''' The e-mail layouts of the collection, by name: those of the collection's e-mails and those made while its steps
+    ''' are configured.
+    ''' </summary>
+    Public Shared Function Layouts_Cobranca(Contexto As S9DbContext) As List(Of Configuracoes_Email_Layout)
+        Dim Codigos = {Enumerador.Tipo_Tela_Email.Envio_Cobranca, Enumerador.Tipo_Tela_Email.Cobranca}.Select(Function(T) Classe_Configuracoes_Email_Layout.Codigo_Tipo(T)).ToList()
+        Return Contexto.Set(Of Configuracoes_Email_Layout)().AsNoTracking().Where(Function(L) Codigos.Contains(L.Codigo_Configuracao)).OrderBy(Function(L) L.Nome_Configuracao).ToList()
+    End Function
 
     ''' <summary>The customer's e-mail (the first of his contacts that has one).</summary>
     Public Sub Carregar_Email_Cli_For(Ordem_Cli_For As Integer)

@@ -33,6 +33,19 @@ Public Class Classe_Configuracoes_Individuais_Cobranca
         AddHandler Detalhe_Protesto.Valor_SalvarChanged, Sub() Passo.Ordem_Protesto = CInt(Val(If(Detalhe_Protesto.Valor_Salvar, 0)))
     End Sub
 
+    Private _Lista_Layouts_Email As List(Of Configuracoes_Email_Layout)
+    ''' <summary>The e-mail layouts of the collection an e-mail step may be linked to (read on first use).</summary>
+    Public ReadOnly Property Lista_Layouts_Email As List(Of Configuracoes_Email_Layout)
+        Get
+            If _Lista_Layouts_Email Is Nothing Then
+                Using Contexto = Classe_Cobranca_Manutencao.Conectar()
+                    _Lista_Layouts_Email = Classe_Cobranca_Manutencao_Passo_Email.Layouts_Cobranca(Contexto)
+                End Using
+            End If
+            Return _Lista_Layouts_Email
+        End Get
+    End Property
+
     Friend Shared Function Copiar(Passo As Grupos_Passos_Cobranca_Itens) As Grupos_Passos_Cobranca_Itens
         Dim Copia As New Grupos_Passos_Cobranca_Itens
         For Each Propriedade In GetType(Grupos_Passos_Cobranca_Itens).GetProperties().Where(Function(P) P.CanWrite)
