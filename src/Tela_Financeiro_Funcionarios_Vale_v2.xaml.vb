@@ -420,6 +420,9 @@ Partial Public Class DockableScreen2
             ' field below.
             Controlador.Validar_Fornecedor_Funcionario()
 
+            ' The panel edits a new voucher of the employee chosen.
+            Controlador.Nova_Linha_Vale()
+
             _Lancamento_Vale = New UC_Lancamento_Vale_v2()
 
             Exibir_Tela(_Lancamento_Vale, Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
@@ -737,6 +740,14 @@ Partial Public Class DockableScreen2
     Private Async Sub Processar_Efetivacao()
 
         Await Verificar_Conexao_Async()
+
+        ' The voucher and its payment are written; what fails is shown and the payment screen stays open.
+        Try
+            Controlador.Gravar_Vale(_Tela_Pagamento.Controlador)
+        Catch ex As Exception
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Grande, Nothing, Nothing, Nothing, "", TextAlignment.Center, False, True, False)
+            Exit Sub
+        End Try
 
         ' Closes the launch screen that sits under the payment screen before the list is cleared
         ' and searched again.

@@ -22,4 +22,19 @@ Public Class Vale_Funcionario_Testes
         Assert.Equal("Descrição", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Vales.Validar_Baixa()).Nome_Campo)
     End Sub
 
+    <Fact>
+    Public Sub Vale_Dado_E_Uma_Conta_Paga_Ao_Funcionario_Pelo_Pagamento()
+        Dim Vale As New View_Funcionarios_Vales With {.Valor = 150D, .Descricao = "Adiantamento", .Data_Lancamento = #6/1/2026#, .Data_Vencimento = #6/30/2026#}
+        Dim Pagamento As New Financeiro_Formas_Recebimento_Pagamento_v2 With {.Ordem = 33, .Ordem_Caixa = 2, .Data = #6/2/2026#}
+
+        Dim Conta = Classe_Financeiro_Vale_Funcionario.Conta_Do_Vale(Vale, Pagamento, 70, 1, 9)
+
+        Assert.Equal(Classe_Financeiro_Contas_Filtros_v2.Codigo(S9_Ambiente.Enumerador.Financeiro.Pagar_Receber.Pagar), Conta.Pagar_Receber)
+        Assert.Equal(Classe_Financeiro_Contas_Filtros_v2.Codigo(S9_Ambiente.Enumerador.Financeiro.Situacao_Conta.Efetivada), Conta.Situacao)
+        Assert.Equal({70, 1, 9, 2, 33}, {Conta.Ordem_Cli_For, Conta.Ordem_Filial, Conta.Ordem_Plano_Contas3, Conta.Ordem_Caixa, Conta.Ordem_Formas_Recebimento_Pagamento})
+        Assert.Equal({150D, 150D}, {Conta.Valor_Total, Conta.Valor_Pago})
+        Assert.Equal(#6/2/2026#, Conta.Data_Pagamento.Value)
+        Assert.Equal(#6/30/2026#, Conta.Data_Vencimento.Value)
+    End Sub
+
 End Class

@@ -87,6 +87,49 @@ Public Class Classe_Financeiro_Vale_Funcionario
     End Sub
 
     ''' <summary>
+    ''' Writes the voucher being given (Validar_Linha first) with its payment to the employee confirmed on the payment
+    ''' screen: the payment (Formas.Gravar_Linha, with its cheques, card slips and instalments, each becoming an open
+    ''' payable), the payable of the voucher paid by it (Conta_Do_Vale), to which the voucher is linked, and the voucher.
+    ''' </summary>
+    Public Sub Gravar_Vale(Formas As Classe_Formas_Recebimento_Pagamento_v2)
+        Validar_Linha()
+        Formas.Gravar_Linha()
+        Dim Ordem = Linha.Ordem_Funcionario
+        Dim Filial As Integer = If(Ambiente.Filial_Atual.Instancia Is Nothing, 0, CInt(Ambiente.Filial_Atual.Instancia.Ordem))
+        Dim Plano = CInt(Val(If(Formas.Detalhe_Plano_Contas3.Valor_Salvar, 0)))
+        If Plano = 0 Then Plano = Controlador_Configuracao.ORDEM_PLANO_CONTAS3_PADRAO_RECDESP
+        If Plano = 0 Then Plano = CInt(Val(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Controlador_Configuracao.Plano_Contas_Receita_Despesa_Padrao)))
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Cli_For = Contexto.Set(Of Funcionarios)().Where(Function(F) F.Ordem = Ordem).Select(Function(F) F.Ordem_Cli_For).FirstOrDefault()
+            Dim Conta = Conta_Do_Vale(Linha, Formas.Linha, Cli_For, Filial, Plano)
+            Contexto.Set(Of Financeiro_Contas)().Add(Conta)
+            Dim Data = If(Formas.Linha.Data, Date.Today)
+            For Each Forma In Formas.Controlador_Cheques.Lista_Formas_Contas.Concat(Formas.Controlador_Cartoes.Lista_Formas_Contas).Concat(Formas.Controlador_Parcelamento.Lista_Formas_Contas)
+                Contexto.Set(Of Financeiro_Contas)().Add(Formas.Conta_Da_Forma(Forma, Conta.Pagar_Receber, Linha.Descricao, If(Forma.Ordem_Cli_For <> 0, Forma.Ordem_Cli_For, Cli_For),
+                                                                             Filial, Plano, 0, 0, Data, Tela_De_Origem.Lancamento_Baixa_Vales_Funcionario))
+            Next
+            Contexto.SaveChanges()
+            Linha.Ordem_Financeiro_Contas = Conta.Ordem
+        End Using
+        Gravar_Linha()
+    End Sub
+
+    ''' <summary>
+    ''' The payable of a voucher paid at once by the payment Registro: to the employee's supplier record Ordem_Cli_For,
+    ''' of the voucher's value, description and dates, settled on the payment's date with its cash register.
+    ''' </summary>
+    Public Shared Function Conta_Do_Vale(Vale As View_Funcionarios_Vales, Registro As Financeiro_Formas_Recebimento_Pagamento_v2, Ordem_Cli_For As Integer,
+                                         Ordem_Filial As Integer, Ordem_Plano_Contas3 As Integer) As Financeiro_Contas
+        Return New Financeiro_Contas With {
+            .Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Pagar), .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Efetivada),
+            .Tela_Origem = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_De_Origem.Lancamento_Baixa_Vales_Funcionario),
+            .Ordem_Cli_For = Ordem_Cli_For, .Ordem_Filial = Ordem_Filial, .Ordem_Plano_Contas3 = Ordem_Plano_Contas3, .Ordem_Caixa = Registro.Ordem_Caixa,
+            .Descricao = Vale.Descricao, .Data_Emissao = If(Vale.Data_Lancamento, Date.Today), .Data_Vencimento = Vale.Data_Vencimento,
+            .Data_Pagamento = If(Registro.Data, Date.Today), .Valor_Base = Vale.Valor, .Valor_Total = Vale.Valor, .Valor_Total_Cobrado = Vale.Valor,
+            .Valor_Pago = Vale.Valor, .Ordem_Formas_Recebimento_Pagamento = Registro.Ordem}
+    End Function
+
+    ''' <summary>
     ''' Searches the vouchers of the employee whose code is Codigo_Funcionario (all employees with 0), settled or open
     ''' (both when Baixados is not given), by due date.
     ''' </summary>
