@@ -46,6 +46,19 @@ Public Class Recibos_Testes
     End Sub
 
     <Fact>
+    Public Sub Recibo_E_Do_Cliente_Com_Nome_Documento_E_Endereco()
+        Dim Recibo As New Recibos
+        Classe_Financeiro_Recibos.Preencher_Pagador(Recibo, New Cli_For With {.Ordem = 7, .Nome = "José da Silva", .CPF = "123.456.789-09", .Endereco = "Rua A",
+                                                                          .Numero = "10", .Bairro = "Centro", .Cidade = "Niterói", .Estado = "RJ", .CEP = "24020-000"})
+        Assert.Equal(7, Recibo.Ordem_Cli_For)
+        Assert.Equal({"José da Silva", "123.456.789-09"}, {Recibo.Nome_Cli_For, Recibo.CNPJ_CPF})
+        Assert.Equal("Rua A, 10 - Centro - Niterói/RJ - 24020-000", Recibo.Endereco)
+
+        Classe_Financeiro_Recibos.Preencher_Pagador(Recibo, New Cli_For With {.Nome = "Mercado", .CNPJ = "12.345.678/0001-90", .CPF = "1"})
+        Assert.Equal({"12.345.678/0001-90", ""}, {Recibo.CNPJ_CPF, Recibo.Endereco})
+    End Sub
+
+    <Fact>
     Public Sub Busca_De_Recibos_Pelo_Periodo_De_Emissao_Ou_Pelo_Numero()
         Dim Lista = {New Recibos With {.Ordem = 1, .Data_Recibo = #3/1/2026 10:00:00 AM#},
                      New Recibos With {.Ordem = 2, .Data_Recibo = #3/5/2026 6:30:00 PM#},

@@ -162,7 +162,7 @@ Public Class Classe_Financeiro_Recibos
     ''' Makes a new receipt of the accounts settled: the value paid of them all (their charged value, or their value
     ''' when nothing was charged) and one line per account (description, due date, value paid); with
     ''' Incluir_Saldo_Futuro a last line gives what is still open in Lista_Contas_Em_Aberto; without Detalhar_Contas
-    ''' one line sums the accounts up.
+    ''' one line sums the accounts up. The receipt is of the customer/supplier of the first account (Preencher_Pagador).
     ''' </summary>
     Public Sub Gerar(Contas As IEnumerable(Of IFinanceiro_Contas), Optional Incluir_Saldo_Futuro As Boolean = False, Optional Detalhar_Contas As Boolean = True)
         Dim Recibo As New Recibos
@@ -188,7 +188,28 @@ Public Class Classe_Financeiro_Recibos
         End If
         Recibo.Valor = Total
         Recibo.Descricao = String.Join(vbCrLf, Linhas)
+        If Recibo.Ordem_Cli_For <> 0 AndAlso Not String.IsNullOrWhiteSpace(Conexao) Then
+            Dim Ordem_Cli_For = Recibo.Ordem_Cli_For
+            Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+                Preencher_Pagador(Recibo, Contexto.Set(Of Cli_For)().AsNoTracking().FirstOrDefault(Function(C) C.Ordem = Ordem_Cli_For))
+            End Using
+        End If
         Linha = Recibo
+    End Sub
+
+    ''' <summary>
+    ''' The customer/supplier the receipt is of: his name, CNPJ (else CPF) and address (street and number, complement,
+    ''' district, city/state, postcode, the parts he has). Nothing leaves the receipt as it is.
+    ''' </summary>
+    Public Shared Sub Preencher_Pagador(Recibo As Recibos, Cliente As Cli_For)
+        If Cliente Is Nothing Then Exit Sub
+        Recibo.Ordem_Cli_For = Cliente.Ordem
+        Recibo.Nome_Cli_For = If(Cliente.Nome, "")
+        Recibo.CNPJ_CPF = If(String.IsNullOrWhiteSpace(Cliente.CNPJ), If(Cliente.CPF, ""), Cliente.CNPJ)
+        Dim Cidade = String.Join("/", {Cliente.Cidade, Cliente.Estado}.Where(Function(P) Not String.IsNullOrWhiteSpace(P)).Select(Function(P) P.Trim()))
+        Dim Partes = {String.Join(", ", {Cliente.Endereco, Cliente.Numero}.Where(Function(P) Not String.IsNullOrWhiteSpace(P)).Select(Function(P) P.Trim())),
+                      Cliente.Complemento, Cliente.Bairro, Cidade, Cliente.CEP}
+        Recibo.Endereco = String.Join(" - ", Partes.Where(Function(P) Not String.IsNullOrWhiteSpace(P)).Select(Function(P) P.Trim()))
     End Sub
 
     ''' <summary>Finds the receipt number Numero (in a fresh context with Novo_Contexto).</summary>
