@@ -300,6 +300,7 @@ Public Class Tela_Emissao_Boletos_Carnes
 
                 If Carne_Matricial Then
 
+                    If Erros_Anteriores.Count > 0 Then Await Aguarde.Show("Atenção", "Ocorreram os seguintes erros:" & vbNewLine & vbNewLine & String.Join(vbNewLine, Erros_Anteriores))
 
                 Else
 
