@@ -28,4 +28,48 @@ Public Class Transferencia_Testes
         Assert.Equal(0, Transferencia.Controlador_Saida_Transferencia.Linha.Ordem_Movimento)
     End Sub
 
+    ''' <summary>A transfer whose movement is written in memory: the written items are what the movement's writing takes.</summary>
+    Private Class Transferencia_Sem_Banco
+        Inherits Classe_Saida_Tela_Transferencia
+        Public ReadOnly Gravados As New List(Of S9_Classe_Dados.View_Movimento_Prod_Serv)
+        Public Sub New()
+            MyBase.New(False)
+        End Sub
+        Public Overrides Sub Gravar_Linha()
+            Gravados.Clear()
+            Gravados.AddRange(Linhas_Estoque(Linha, Controlador_Itens.Lista_Sem_Excluidos))
+        End Sub
+    End Class
+
+    Private Shared Function Linhas_Estoque(Movimento As S9_Classe_Dados.Movimento, Itens As IEnumerable(Of Movimento_Item)) As IEnumerable(Of S9_Classe_Dados.View_Movimento_Prod_Serv)
+        Return Itens.Select(Function(I) New S9_Classe_Dados.View_Movimento_Prod_Serv With {.Ordem_Movimento = Movimento.Ordem, .Ordem_Prod_Serv = I.Linha_Banco_Dados.Ordem_Prod_Serv,
+                                                                                          .Quantidade = I.Quantidade, .Estoque_Efetivado = I.Linha_Banco_Dados.Estoque_Efetivado}).ToList()
+    End Function
+
+    ''' <summary>Effected, the transfer's products leave the origin's stock; received, they enter the destination's.</summary>
+    <Fact>
+    Public Sub Transferencia_Efetivada_Sai_Da_Origem_E_Recebida_Entra_No_Destino()
+        Dim Transferencia As New Transferencia_Sem_Banco
+        Transferencia.Linha = New S9_Classe_Dados.Movimento With {.Ordem = 1, .Ordem_Filial = 1, .Entrada_Saida = "S"}
+        Transferencia.Controlador_Saida_Transferencia.Linha = New S9_Classe_Dados.Movimento_Transferencias With {.Ordem_Filial_Para = 2}
+        Dim Item As New Movimento_Item_Saida With {.Quantidade = 3D, .Preco_Unitario = 10D}
+        Item.Linha_Banco_Dados.Ordem_Prod_Serv = 9
+        Item.Linha_Banco_Dados.Codigo = "P9"
+        Transferencia.Controlador_Itens.Lista_Adiciona_Linha(Item)
+
+        ' The movement is written with its items effected; the transfer's own row needs the database.
+        Assert.ThrowsAny(Of Exception)(Sub() Transferencia.Efetivar_Movimento())
+        Assert.True(Transferencia.Linha.Efetivado_Estoque)
+
+        Dim Entrada As New Classe_Movimento_Entrada_Tela_Entrada
+        Entrada.Linha = New S9_Classe_Dados.Movimento With {.Ordem = 2, .Ordem_Filial = 2, .Entrada_Saida = "E"}
+        Assert.Empty(Classe_Transferencia_Entre_Filiais_Receber_Transferencia.Lancar_Itens(Entrada, Transferencia.Controlador_Itens.Lista_Sem_Excluidos))
+        Assert.True(Entrada.Linha.Efetivado_Estoque)
+
+        Dim Itens = Transferencia.Gravados.Concat(Linhas_Estoque(Entrada.Linha, Entrada.Controlador_Itens.Lista_Sem_Excluidos)).AsQueryable()
+        Dim Movimentos = {Transferencia.Linha, Entrada.Linha}.AsQueryable()
+        Assert.Equal(-3D, Classe_ProdServ_Estoque.Saldo(Itens, Movimentos, 9, 1))
+        Assert.Equal(3D, Classe_ProdServ_Estoque.Saldo(Itens, Movimentos, 9, 2))
+    End Sub
+
 End Class

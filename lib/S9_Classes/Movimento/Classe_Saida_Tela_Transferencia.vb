@@ -205,17 +205,12 @@ Public Class Classe_Saida_Tela_Transferencia
         Validar_Destino(Linha.Ordem_Filial, _Controlador_Saida_Transferencia.Linha.Ordem_Filial_Para)
     End Sub
 
-    ''' <summary>Writes the movement and marks the transfer effected today. True when written.</summary>
+    ''' <summary>
+    ''' Writes the movement with its products leaving the origin's stock (Marcar_Estoque_Efetivado) and marks the
+    ''' transfer effected today. True when written; when the writing fails the items stay as they were.
+    ''' </summary>
     Public Function Efetivar_Movimento() As Boolean
-        Dim Erro As Exception = Nothing
-        Dim Concluiu As Gravacao_ConcluidaEventHandler = Sub(ex) Erro = ex
-        AddHandler Gravacao_Concluida, Concluiu
-        Try
-            Gravar_Linha()
-        Finally
-            RemoveHandler Gravacao_Concluida, Concluiu
-        End Try
-        If Erro IsNot Nothing Then Throw Erro
+        Gravar_Estoque_Efetivado(True)
         With _Controlador_Saida_Transferencia
             .Linha.Ordem_Movimento = CInt(Linha.Ordem)
             .Linha.Situacao = Classe_Movimento_Transferencias.Codigo(Situacao_Transferencia.Efetivada)
@@ -226,6 +221,17 @@ Public Class Classe_Saida_Tela_Transferencia
         Return True
     End Function
 
+    ''' <summary>Writes the movement with its products counting in the stock (Efetivar) or no longer; when the writing fails they stay as they were.</summary>
+    Private Sub Gravar_Estoque_Efetivado(Efetivar As Boolean)
+        Marcar_Estoque_Efetivado(Linha, Controlador_Itens.Lista_Produtos_Sem_Excluidos, Efetivar)
+        Try
+            Gravar()
+        Catch
+            Marcar_Estoque_Efetivado(Linha, Controlador_Itens.Lista_Produtos_Sem_Excluidos, Not Efetivar)
+            Throw
+        End Try
+    End Sub
+
     ''' <summary>An effected transfer already received by the other branch cannot be undone.</summary>
     Public Sub Validar_Desefetivar_Transferencia()
         If _Controlador_Saida_Transferencia.Pendente Then Throw New Campo_Incorreto("Situação", "Esta transferência não foi efetivada.")
@@ -233,11 +239,12 @@ Public Class Classe_Saida_Tela_Transferencia
     End Sub
 
     ''' <summary>
-    ''' After the screen confirms (Confirmar_Desefetivacao), puts the transfer back to pending.
-    ''' True when undone.
+    ''' After the screen confirms (Confirmar_Desefetivacao), puts the products back in the origin's stock and the
+    ''' transfer back to pending. True when undone.
     ''' </summary>
     Public Function Desefetivar_Movimento(Ordem_Motivo As Integer, Pedir_Confirmacao As Boolean) As Boolean
         If Pedir_Confirmacao AndAlso Not Confirmar_Desefetivar() Then Return False
+        Gravar_Estoque_Efetivado(False)
         With _Controlador_Saida_Transferencia
             .Linha.Situacao = Classe_Movimento_Transferencias.Codigo(Situacao_Transferencia.Pendente)
             .Linha.Data_Transferencia = Nothing

@@ -156,7 +156,7 @@ Public Class Classe_Transferencia_Entre_Filiais_Receber_Transferencia
         If Operacao Is Nothing Then Throw New Campo_Incorreto("Operação de Entrada", "A operação de entrada não foi encontrada.")
         Entrada.Troca_Operacao(Operacao)
         Entrada.Inicia_Cli_For(Ordem_Fornecedor)
-        Dim Erros = Entrada.Importar_Itens(Controlador_Transferencia.Controlador_Itens.Lista_Sem_Excluidos, Nothing, Manter_Estoque_Efetivado:=True)
+        Dim Erros = Lancar_Itens(Entrada, Controlador_Transferencia.Controlador_Itens.Lista_Sem_Excluidos)
         If Erros.Count > 0 Then
             Throw New Campo_Incorreto("Produtos", String.Join(vbNewLine, Erros.Select(Function(E) E.Key.Linha_Banco_Dados.Codigo & ": " & E.Value.Message)))
         End If
@@ -174,6 +174,16 @@ Public Class Classe_Transferencia_Entre_Filiais_Receber_Transferencia
             .Gravar_Linha()
         End With
     End Sub
+
+    ''' <summary>
+    ''' The items of the transfer (of this database or of a file) enter the entry, their products counting in this
+    ''' branch's stock (Marcar_Estoque_Efetivado) as they left the origin's; the items refused are returned.
+    ''' </summary>
+    Public Shared Function Lancar_Itens(Entrada As Classe_Movimento_Entrada_Tela_Entrada, Itens As IEnumerable(Of Movimento_Item)) As Dictionary(Of Movimento_Item, Exception)
+        Dim Erros = Entrada.Importar_Itens(Itens, Nothing)
+        Classe_Movimento_Entrada_Tela_Entrada.Marcar_Estoque_Efetivado(Entrada.Linha, Entrada.Controlador_Itens.Lista_Produtos_Sem_Excluidos, True)
+        Return Erros
+    End Function
 
     ''' <summary>
     ''' Reads the items of the transfer file chosen into the transfer's items (the grid), each product
