@@ -32,9 +32,25 @@ Public Class Tela_Funcionarios_Avisos
 
     Private Async Sub Carregar_Configuracoes_Avisos()
 
+        ' The employee's settings are read with the controller; the notices he has none of take their defaults.
+        Tela_Pai.Controlador.Controlador_Configuracoes_Avisos.Criar()
+
     End Sub
 
     Private Async Sub Gravar_Alteracoes()
+
+        Try
+
+            Await Tela_Pai.Controlador.Controlador_Configuracoes_Avisos.Gravar_Lista()
+            ' The saved state is the new baseline of the checker.
+            _DChecker.Start()
+
+        Catch ex As Exception
+
+            B_Gravar.Ocultar_Gravado()
+            Dialogo.Exibir(Grid_Raiz, Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, B_Voltar, Nothing, "", System.Windows.TextAlignment.Center, False, True, False)
+
+        End Try
 
     End Sub
 
