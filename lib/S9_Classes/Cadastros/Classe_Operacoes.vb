@@ -33,8 +33,33 @@ Public Class Classe_Operacoes
             _Controlador_Configuracao = Nothing
             Envia_Propriedade_Alterada("Operacao")
             Envia_Propriedade_Alterada("Controlador_Configuracao")
+            Envia_Propriedade_Alterada("Lista_Tipos_Operacao")
         End Set
     End Property
+
+    Private Shared ReadOnly _Tipos_Saida As JaltaRio_Funcoes.Lista_Combo = Lista_Tipos(GetType(Operacao_Saida))
+    Private Shared ReadOnly _Tipos_Entrada As JaltaRio_Funcoes.Lista_Combo = Lista_Tipos(GetType(Operacao_Entrada))
+
+    ''' <summary>The kinds an operation of the direction may have (Operacoes.Tipo), as the register's kind lists offer them.</summary>
+    Public ReadOnly Property Lista_Tipos_Operacao As JaltaRio_Funcoes.Lista_Combo
+        Get
+            Return If(_Operacao = Tipos_Operacao.Entrada, _Tipos_Entrada, _Tipos_Saida)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' One entry per code of the kinds' enumerator, under the first name it is declared with, its code as text (as
+    ''' Operacoes.Tipo keeps it).
+    ''' </summary>
+    Public Shared Function Lista_Tipos(Tipo As Type) As JaltaRio_Funcoes.Lista_Combo
+        Dim Lista As New JaltaRio_Funcoes.Lista_Combo
+        For Each Campo In Tipo.GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static)
+            Dim Valor = CType(Campo.GetValue(Nothing), [Enum])
+            Dim Codigo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Valor))
+            If Not Lista.Any(Function(E) CStr(E.Codigo) = Codigo) Then Lista.Add(New JaltaRio_Funcoes.Enum_Combo(Valor, Codigo, Campo.Name.Replace("_", " "), Nothing))
+        Next
+        Return Lista
+    End Function
 
     ''' <summary>The code of the direction kept in Operacoes.Entrada_Saida ("E" or "S").</summary>
     Public ReadOnly Property Codigo_Tipo_Operacao As String
