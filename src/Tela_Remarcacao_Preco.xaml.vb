@@ -86,10 +86,10 @@ Public Class Tela_Remarcacao_Preco
         ' off the focus scope lets this screen's focus be handled by the host's scope.
         If S9_Ambiente.Ambiente.Seguranca.Habilita_Corporate = True Then
             FocusManager.SetIsFocusScope(Me, False)
-        Else
-            _Controlador = New S9_Classes.Classe_Remarcacao_Preco
-            Me.DataContext = Controlador
         End If
+        ' Opened from the menu no search screen configures it: it works with its own controller.
+        _Controlador = New S9_Classes.Classe_Remarcacao_Preco
+        Me.DataContext = Controlador
 
     End Sub
     Private Sub B_Remarcar_Click() Handles B_Remarcar.Click
@@ -122,19 +122,19 @@ Public Class Tela_Remarcacao_Preco
     ''' here and done by the host, and the same applies to the two handlers below.
     ''' </summary>
     Private Sub Botoes_Controle_Tela_Antes_Maximizar(sender As Object, e As ControleTelaEventArgs) Handles Botoes_Controle_Tela.Antes_Maximizar, Botoes_Controle_Tela.Antes_Restaurar
-        If S9_Ambiente.Ambiente.Seguranca.Habilita_Corporate Then
+        If S9_Ambiente.Ambiente.Seguranca.Habilita_Corporate AndAlso _Tela_Busca IsNot Nothing Then
             e.Cancelar = True
             _Tela_Busca.Maximizar_Restaurar()
         End If
     End Sub
     Private Sub Botoes_Controle_Tela_Minimizar_Click(sender As Object, e As ControleTelaEventArgs) Handles Botoes_Controle_Tela.Antes_Minimizar
-        If S9_Ambiente.Ambiente.Seguranca.Habilita_Corporate Then
+        If S9_Ambiente.Ambiente.Seguranca.Habilita_Corporate AndAlso _Tela_Busca IsNot Nothing Then
             e.Cancelar = True
             _Tela_Busca.Minimizar()
         End If
     End Sub
     Private Sub Botoes_Controle_Tela_Desacoplar_Acoplar_Click(sender As Object, e As ControleTelaEventArgs) Handles Botoes_Controle_Tela.Antes_Acoplar, Botoes_Controle_Tela.Antes_Desacoplar
-        If S9_Ambiente.Ambiente.Seguranca.Habilita_Corporate Then
+        If S9_Ambiente.Ambiente.Seguranca.Habilita_Corporate AndAlso _Tela_Busca IsNot Nothing Then
             e.Cancelar = True
             _Tela_Busca.Acoplar_Desacoplar()
         End If
@@ -147,7 +147,7 @@ Public Class Tela_Remarcacao_Preco
         If valor_vindo_da_busca = True Then
             Exit Sub
         End If
-        If S9_Ambiente.Ambiente.Seguranca.Habilita_Corporate Then
+        If S9_Ambiente.Ambiente.Seguranca.Habilita_Corporate AndAlso _Tela_Busca IsNot Nothing Then
             Dim Cancelar_Tela = Not DChecker.Confirma_Cancelar_Alteracoes(B_Gravar, "Existem alterações não gravadas. Deseja sair assim mesmo?", False)
             If Cancelar_Tela = True Then
                 e.Cancelar = True
@@ -213,7 +213,7 @@ Public Class Tela_Remarcacao_Preco
         Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", Mensagem, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Nothing, Sub() Slider_Menu.Seleciona_UserControl(Of UC_Remarcacao_Preco_Geral)(Nothing, Controle), "", TextAlignment.Center, False, True, False)
     End Sub
     Private Sub B_Voltar_Click() Handles B_Voltar.Click
-        If S9_Ambiente.Ambiente.Seguranca.Habilita_Corporate = True Then
+        If S9_Ambiente.Ambiente.Seguranca.Habilita_Corporate = True AndAlso _Tela_Busca IsNot Nothing Then
             If Not DChecker.Confirma_Cancelar_Alteracoes(B_Gravar, "Existem alterações não gravadas. Deseja sair assim mesmo?", False) Then
                 Exit Sub
             Else
@@ -317,16 +317,18 @@ Public Class Tela_Remarcacao_Preco
     Public Async Sub Editar(Valor_Localizar As Object, Optional Volta_Primeira_Aba As Boolean = True, Optional Procura_Codigo As Object = 0, Optional Usar_Ordem As Boolean = False) Implements ITela_Edicao_Local.Editar
         Dim Valor_Local_Localizar As Object = Valor_Localizar
         Dim Familia As Object = Procura_Codigo
+        ' Opened from the menu, with no search screen, the screen's own controller reads the row.
+        Dim Controlador_Busca As S9_Classes.Classe_Remarcacao_Preco = If(_Tela_Busca Is Nothing, _Controlador, _Tela_Busca.Controlador)
         Await Task.Factory.StartNew(
                 Sub()
-                    If Not _Tela_Busca.Controlador.Acha1(Valor_Local_Localizar) Then '' Nao achou a linha apresenta mensagem e cria nova
+                    If Not Controlador_Busca.Acha1(Valor_Local_Localizar) Then '' Nao achou a linha apresenta mensagem e cria nova
                         Dispatcher.BeginInvoke(
                             Sub()
                                 ' A new blank line is created only when Procura_Codigo is 0, the
                                 ' default. For any other value a lookup that finds nothing leaves
                                 ' the current line as it is.
                                 If Familia = 0 Then
-                                    _Tela_Busca.Controlador.Nova_Linha()
+                                    Controlador_Busca.Nova_Linha()
                                     Dialogo_Modal.Mostrar("Atenção", "O registro não foi encontrado.", B_Novo, Nothing, Nothing, False, "OK", Tamanhos_Dialogo_Modal.Medio)
                                 End If
                             End Sub)
