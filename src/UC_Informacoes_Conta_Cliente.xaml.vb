@@ -34,6 +34,15 @@ Partial Public Class UC_Informacoes_Conta_Cliente
 
     Private Async Sub Remontar_Pesquisa()
 
+        ' The kind of accounts chosen (all, not received, to receive) is read before the search leaves the screen's thread.
+        Dim Tipo_Contas As Integer = Conta_Cliente_Tipo_Contas.SelectedIndex
+        Dim Controlador = Tela_Pai.Controlador
+        Try
+            Await Task.Run(Sub() Controlador.Pesquisar_Conta_Caderno(Tipo_Contas))
+        Catch ex As Exception
+            S9_Funcoes.Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Atenção", ex.Message, Foco_Acessibilidade:=Button_Remontar)
+        End Try
+
     End Sub
 
     Private Sub UC_Informacoes_Conta_Cliente_KeyDown(sender As Object, e As System.Windows.Input.KeyEventArgs) Handles Me.KeyDown

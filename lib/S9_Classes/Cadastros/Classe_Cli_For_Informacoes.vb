@@ -207,6 +207,26 @@ Public Class Classe_Cli_For_Informacoes
     ''' <summary>The totals the receivables' boxes show (Total_Geral, Recebidas, A_Receber, Vencidas, then one per situation code).</summary>
     Public ReadOnly Property Tabela_Receber_Valores_Tela As New Dictionary(Of String, Decimal)
     ''' <summary>The receivables' totals being worked out by the last rebuild, before the boxes show them.</summary>
+    ''' <summary>
+    ''' Reads into the account book (Controlador_Conta_Caderno) the row's receivables of its account book (Tela_Origem
+    ''' Conta_Caderno, kept by its code or its name) of the branch chosen there (none: every branch): all of them
+    ''' (Tipo_Contas 0), those not received (1) or those to receive (2), by due date.
+    ''' </summary>
+    Public Sub Pesquisar_Conta_Caderno(Tipo_Contas As Integer)
+        Dim Controlador = Controlador_Conta_Caderno
+        Dim Cli_For = Ordem_Cli_For
+        Dim Filial = If(Controlador.Detalhe_Filial.Valor_Salvar Is Nothing OrElse Not IsNumeric(Controlador.Detalhe_Filial.Valor_Salvar), 0, CInt(Controlador.Detalhe_Filial.Valor_Salvar))
+        Dim Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber)
+        Dim Origens = {Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_De_Origem.Conta_Caderno), Tela_De_Origem.Conta_Caderno.ToString()}
+        Dim Recebida = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Efetivada)
+        Dim Aberta = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
+        Dim Consulta = Controlador.Contexto_Lista.Set(Of Financeiro_Contas)().
+            Where(Function(C) C.Ordem_Cli_For = Cli_For AndAlso C.Pagar_Receber = Receber AndAlso Origens.Contains(C.Tela_Origem) AndAlso (Filial = 0 OrElse C.Ordem_Filial = Filial))
+        If Tipo_Contas = 1 Then Consulta = Consulta.Where(Function(C) C.Situacao <> Recebida)
+        If Tipo_Contas = 2 Then Consulta = Consulta.Where(Function(C) C.Situacao = Aberta)
+        Controlador.Executa_Pesquisa(Consulta.OrderBy(Function(C) C.Data_Vencimento).ThenBy(Function(C) C.Ordem), 1)
+    End Sub
+
     Public ReadOnly Property Tabela_Temp_Receber_Valores_Tela_Em_Andamento As New Dictionary(Of String, Decimal)
 
     Private _Lista_Contas_Pagar As List(Of Financeiro_Contas)
