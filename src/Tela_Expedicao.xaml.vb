@@ -904,7 +904,19 @@ Partial Public Class DockedScreen2
 #Region "Teclado"
 
     Private Sub B_Imprimir_Click(sender As Object, e As RoutedEventArgs) Handles B_Imprimir.Click
-
+        ' The products of the sale being checked out, with what of each was checked, through the report layout.
+        Dim Movimento = Controlador.Controlador_Movimento.Linha
+        If Movimento Is Nothing OrElse Movimento.Ordem = 0 Then
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", "Busque a saída a imprimir.", Foco_Acessibilidade:=B_Buscar)
+            Exit Sub
+        End If
+        Dim Layout As New Modelo_Relatorio("Expedição")
+        Layout.Coluna("Linha_Banco_Dados.Codigo", "Código").Coluna("Linha_Banco_Dados.Nome", "Produto").Coluna("Quantidade", "Quantidade", "N3", True).
+            Coluna("Linha_Banco_Dados.Conferido_Expedicao", "Conferido")
+        Layout.Cabecalho.Add(New Campo_Relatorio() With {.Text = Ambiente.Sistema.Nome_Empresa})
+        Layout.Cabecalho.Add(New Campo_Relatorio("Saída") With {.Text = CStr(Movimento.Sequencia)})
+        S9_Classes.Relatorio.Retorno_Foco = B_Imprimir
+        S9_Classes.Relatorio.Abrir(Controlador.Controlador_Movimento.Controlador_Itens.Lista_Produtos_Sem_Excluidos, Layout)
     End Sub
 
     ''' <summary>
