@@ -63,6 +63,13 @@ Public Class ProdServAwaitScreen
 
     Private Async Sub Inicia_Dados_Tela()
 
+        ' The grade controller read the product's items when the product screen made it (Inicializa_Grade): the grid
+        ' shows them and the checker takes them as the state written.
+        Cab_Nome.Text = _Tela_Pai.Controlador_Produtos.Linha.Nome
+        Controlador.Filtrar_Lista(Buscar.Text)
+        _DChecker.Container = Tela_Em_Si_Prod_Serv_Grade
+        _DChecker.Start()
+
     End Sub
 
     Private Sub PART_Remover_Tudo_Click(sender As Object, e As RoutedEventArgs) Handles PART_Remover_Tudo.Click
@@ -208,10 +215,10 @@ Public Class ProdServAwaitScreen
 
         ' These columns become read-only in the single-user (Monousuario) edition. This runs on
         ' every Loaded, before the one-time guard.
-        DataGrid_Grade.Columns(10).IsReadOnly = S9_Ambiente.Ambiente.Sistema.Instancia.Versao_ACP_Rodando = S9_Ambiente.Ambiente.Versao_Shop.Monousuario
-        DataGrid_Grade.Columns(11).IsReadOnly = S9_Ambiente.Ambiente.Sistema.Instancia.Versao_ACP_Rodando = S9_Ambiente.Ambiente.Versao_Shop.Monousuario
-        DataGrid_Grade.Columns(12).IsReadOnly = S9_Ambiente.Ambiente.Sistema.Instancia.Versao_ACP_Rodando = S9_Ambiente.Ambiente.Versao_Shop.Monousuario
-        DataGrid_Grade.Columns(13).IsReadOnly = S9_Ambiente.Ambiente.Sistema.Instancia.Versao_ACP_Rodando = S9_Ambiente.Ambiente.Versao_Shop.Monousuario
+        ' Of the positions 10 to 13, those the grid has.
+        For Each Coluna In DataGrid_Grade.Columns.Skip(10).Take(4)
+            Coluna.IsReadOnly = S9_Ambiente.Ambiente.Sistema.Instancia.Versao_ACP_Rodando = S9_Ambiente.Ambiente.Versao_Shop.Monousuario
+        Next
 
         ' Loaded can fire again when the control re-enters the visual tree. The Static flag
         ' belongs to this instance, so Inicia_Dados_Tela runs once per instance.
@@ -264,6 +271,16 @@ Public Class ProdServAwaitScreen
 
 
     Private Async Sub B_Salvar_Prod_Serv_Grade_Valida_Gravacao(sender As Object, e As Valida_GravacaoEventArgs) Handles B_Salvar_Prod_Serv_Grade.Valida_Gravacao
+
+        ' The items added to and removed from the grade controller's list are written; the state written becomes the
+        ' checker's.
+        Try
+            Controlador.Gravar_Lista()
+            _DChecker.Start()
+        Catch ex As Exception
+            e.Ocorreu_Erro = True
+            Dialogo.Exibir(Me.Tela_Raiz_Prod_Serv_Grade, Me.Tela_Em_Si_Prod_Serv_Grade, "Atenção", ex.Message, Tamanho:=Tamanhos_Dialogo_Modal.Medio, Botao_Foco:=B_Salvar_Prod_Serv_Grade)
+        End Try
 
     End Sub
 
