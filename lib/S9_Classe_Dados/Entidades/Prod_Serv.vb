@@ -511,6 +511,17 @@ Public Class Prod_Serv
         End Set
     End Property
 
+    Private _Classificacao_ABC As String
+    ''' <summary>The product's class (A, B or C) in the last ABC classification of its sales (Classe_Classificacao_ABC).</summary>
+    Public Property Classificacao_ABC As String
+        Get
+            Return _Classificacao_ABC
+        End Get
+        Set(value As String)
+            SetProperty(_Classificacao_ABC, value)
+        End Set
+    End Property
+
     Private _Cod_Fornec1 As String
     Public Property Cod_Fornec1 As String
         Get
