@@ -2,7 +2,7 @@ Imports S9_Classes
 
 Partial Public Class Tela_Grupos_Funcionarios
             Inherits System.Windows.Controls.UserControl
-            Implements ITela_Edicao_Local
+            Implements ITela_Edicao_Tela_Pai
 
 #Region "Implementação ITela_Edicao_Local"
 
@@ -11,7 +11,7 @@ Partial Public Class Tela_Grupos_Funcionarios
     ''' Uses the same parent type as Tela_Funcionarios, but binds the employee groups controller
     ''' instead.
     ''' </summary>
-    Sub Define_Tela_Pai(Tela_Pai As ITela_Pai) Implements ITela_Edicao_Local.Define_Tela_Pai
+    Sub Define_Tela_Pai(Tela_Pai As ITela_Pai) Implements ITela_Edicao_Tela_Pai.Define_Tela_Pai
 
         If TypeOf Tela_Pai Is ITela_Pai_Funcionarios Then
 

@@ -13,6 +13,12 @@ Public Class Classe_Grupos_Funcionarios
         Return Contexto_Pesquisa.Set(Of Grupos_Funcionarios)().OrderBy(Function(G) G.Nome)
     End Function
 
+    ''' <summary>Writes the group (the employee groups register, Tela_Grupos_Funcionarios): its name is required.</summary>
+    Public Overrides Sub Gravar_Linha()
+        If Linha Is Nothing OrElse String.IsNullOrWhiteSpace(Linha.Nome) Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Nome", "Informe o nome do grupo.")
+        MyBase.Gravar_Linha()
+    End Sub
+
     ''' <summary>Lists every group, by name.</summary>
     Public Sub Pesquisar_Todos()
         Executa_Pesquisa(Monta_Query_Pro(Contexto_Lista), 1, True, True)
