@@ -186,16 +186,16 @@ Public Class Tela_Atualizar_Carga_Tributaria
                                                               ' The values are written in the callback, after the
                                                               ' popup finishes hiding (300).
                                                               Ocultar_Tela(Tela_Cadastro_NCM, 300, , , Sub()
-                                                                                                      ' Pausar_Buscas is True only while the three values
+                                                                                                      ' Desabilita_Buscas is True only while the three values
                                                                                                       ' are set. Keep any new field write between this
                                                                                                       ' line and the reset to False.
-                                                                                                      D.Associacao_NCM.Pausar_Buscas = True
+                                                                                                      D.Associacao_NCM.Desabilita_Buscas = True
                                                                                                       ' The stored value is the entity's Ordem, while
                                                                                                       ' Codigo is the key and Nome the detail text.
                                                                                                       D.Associacao_NCM.Valor_Salvar = Entidade_Selecionada.Ordem
                                                                                                       D.Associacao_NCM.Valor_Chave = Entidade_Selecionada.Codigo
                                                                                                       D.Associacao_NCM.Valor_Detalhe = Entidade_Selecionada.Nome
-                                                                                                      D.Associacao_NCM.Pausar_Buscas = False
+                                                                                                      D.Associacao_NCM.Desabilita_Buscas = False
                                                                                                   End Sub)
 
                                                           End Sub
@@ -212,11 +212,11 @@ Public Class Tela_Atualizar_Carga_Tributaria
         'Adicionar eventos de retorno
         AddHandler Tela_Cadastro_NBS.Selecionou_Entidade, Sub(Entidade_Selecionada As NBS)
                                                               Ocultar_Tela(Tela_Cadastro_NBS, 300, , , Sub()
-                                                                                                      D.Associacao_NBS.Pausar_Buscas = True
+                                                                                                      D.Associacao_NBS.Desabilita_Buscas = True
                                                                                                       D.Associacao_NBS.Valor_Salvar = Entidade_Selecionada.Ordem
                                                                                                       D.Associacao_NBS.Valor_Chave = Entidade_Selecionada.Codigo
                                                                                                       D.Associacao_NBS.Valor_Detalhe = Entidade_Selecionada.Nome
-                                                                                                      D.Associacao_NBS.Pausar_Buscas = False
+                                                                                                      D.Associacao_NBS.Desabilita_Buscas = False
                                                                                                   End Sub)
 
                                                           End Sub

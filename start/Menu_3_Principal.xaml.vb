@@ -351,6 +351,15 @@ Public Class Menu_3_Principal
         Entrada(Menu_Principal.Movimento, "Contagem de Estoque - Busca", "Contagem_Estoque", Function() New Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Contagem_Estoque, S9_Classe_Dados.Contagem_Estoque_Detalhe, S9_Classes.Classe_Contagem_Estoque, Tela_Contagem_Estoque)("Contagem de Estoque - Busca", {"Busca_Simples_Contagem_Estoque"}, "Estilo_Expander_Busca_Movimento", "Estilo_Borda_Externa_Movimento", "Descricao", New StockCountFilterScreen, Nothing, Nothing, False, False, New Tela_Contagem_Estoque_Busca_Filtro_Simples, "", "Últimos Acessados", Nothing, True, Nothing, False, Ambiente.Versao_Shop.Todas))
         Entrada(SubMenu_Cad_ProdServ, "Composição de Produtos", "Composicao_Produtos", Function() New Tela_Industria_Composicao_Produtos)
         Entrada(SubMenu_Cad_ProdServ, "Classificação ABC de Produtos", "Classificacao_Produtos_ABC", Function() New ClassificacaoAbcScreen)
+        Entrada(SubMenu_Cad_ProdServ, "Atualizar Carga Tributária", "Prod_Serv", Function() New Tela_Atualizar_Carga_Tributaria)
+        Dim Item_Nova_Carga As New JaltaRioMenu_Principal_Item With {.Header = "Atualizar Nova Carga Tributária (Estados)"}
+        AddHandler Item_Nova_Carga.Click, Sub(s, a)
+                                              a.Handled = True
+                                              If Not Classe_Segurancas.Consultar_Seguranca(Ambiente.Usuario_Atual.Instancia.Ordem, "Prod_Serv", Classe_Segurancas.Tipo_Funcao.Acessar, Menu_Principal, "", True) Then Exit Sub
+                                              Dim Tela As New Tela_Atualizar_Nova_Carga_Tributaria With {.Owner = Me}
+                                              Tela.ShowDialog()
+                                          End Sub
+        SubMenu_Cad_ProdServ.Items.Add(Item_Nova_Carga)
         Entrada(Menu_Principal.Movimento, "Agrupamento de Sequências", "Agrupamento_Sequencias", Function() New Tela_Agrupamento_Sequencias)
         Entrada(Menu_Principal.Movimento, "NFC-e: Endereços dos WebServices", "NFCe_WebServices", Function() If(Ambiente.Fiscal.Geral.Executando_Fiscal, New Tela_NFe_WebServices_Fiscal(S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFCe), New Tela_NFe_Webservices(S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFCe)))
         Entrada(SubMenu_Fiscal_SAT, "Consultar SAT", "SAT_Consultar", Function() New Tela_SAT_Consultar)

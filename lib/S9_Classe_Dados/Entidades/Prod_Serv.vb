@@ -522,6 +522,50 @@ Public Class Prod_Serv
         End Set
     End Property
 
+    Private _Carga_Tributaria_Nacional As Decimal
+    ''' <summary>The approximate federal tax burden (%) of the product, national, by its NCM or NBS code (Classe_Carga_Tributaria).</summary>
+    Public Property Carga_Tributaria_Nacional As Decimal
+        Get
+            Return _Carga_Tributaria_Nacional
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Carga_Tributaria_Nacional, value)
+        End Set
+    End Property
+
+    Private _Carga_Tributaria_Importado As Decimal
+    ''' <summary>The approximate federal tax burden (%) of the product, imported.</summary>
+    Public Property Carga_Tributaria_Importado As Decimal
+        Get
+            Return _Carga_Tributaria_Importado
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Carga_Tributaria_Importado, value)
+        End Set
+    End Property
+
+    Private _Carga_Tributaria_Estadual As Decimal
+    ''' <summary>The approximate state tax burden (%) of the product.</summary>
+    Public Property Carga_Tributaria_Estadual As Decimal
+        Get
+            Return _Carga_Tributaria_Estadual
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Carga_Tributaria_Estadual, value)
+        End Set
+    End Property
+
+    Private _Carga_Tributaria_Municipal As Decimal
+    ''' <summary>The approximate municipal tax burden (%) of the product.</summary>
+    Public Property Carga_Tributaria_Municipal As Decimal
+        Get
+            Return _Carga_Tributaria_Municipal
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Carga_Tributaria_Municipal, value)
+        End Set
+    End Property
+
     Private _Cod_Fornec1 As String
     Public Property Cod_Fornec1 As String
         Get
