@@ -43,4 +43,15 @@ Public Class Operacoes_Testes
         Assert.Equal({1}, Filtro.Filtrar(Operacoes_Saida, "").Select(Function(O) O.Ordem).ToArray())
     End Sub
 
+    ''' <summary>The register's kind list offers each kind once, under its first name, its code as Operacoes.Tipo keeps it.</summary>
+    <Fact>
+    Public Sub Lista_de_tipos_oferece_cada_codigo_uma_vez_como_texto()
+        Dim Saida = Classe_Operacoes.Lista_Tipos(GetType(Operacao_Saida))
+        Assert.Equal(Saida.Count, Saida.Select(Function(T) CStr(T.Codigo)).Distinct().Count())
+        Dim Venda = Assert.Single(Saida, Function(T) CStr(T.Codigo) = "VND")
+        Assert.Equal("Venda", Venda.Nome)
+        Assert.Contains(Saida, Function(T) CStr(T.Codigo) = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Operacao_Saida.Orcamento)) AndAlso TypeOf T.Codigo Is String)
+        Assert.Contains(Classe_Operacoes.Lista_Tipos(GetType(Operacao_Entrada)), Function(T) CStr(T.Codigo) = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Operacao_Entrada.Pedido_Compra)))
+    End Sub
+
 End Class
