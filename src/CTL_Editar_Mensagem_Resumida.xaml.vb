@@ -53,6 +53,11 @@ Public Class MessageEditorControl
         Set(ByVal value As Boolean)
             If _Editando_Mensagem <> value Then
                 _Editando_Mensagem = value
+                ' A message being written ends with the placeholder (Ultimo) the template draws as the recipient
+                ' combo box; the recipients chosen are inserted before it (Count - 1).
+                If value AndAlso Mensagem IsNot Nothing AndAlso Not Mensagem.NView_Mensagens_Funcionarios.Any(Function(F) F.Ultimo = CStr(True)) Then
+                    Mensagem.NView_Mensagens_Funcionarios.Add(New View_Mensagens_Funcionarios() With {.Ultimo = True})
+                End If
 
                 RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("Editando_Mensagem"))
                 RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("Exibe_Contatos"))
@@ -353,14 +358,15 @@ Public Class MessageEditorControl
 
     Private Sub Button_Abre_Grupos_Click(sender As Object, e As RoutedEventArgs) Handles Button_Abre_Grupos.Click
 
-        Dim Lista_Funcionarios As New ObservableCollection(Of FuncionariosBase)()
+        Dim Lista_Funcionarios As New JaltaRio.Async.AsyncObservableCollection(Of FuncionariosBase)()
 
         For Each Item In Mensagem.NView_Mensagens_Funcionarios.Where(Function(F) F.Ordem_Funcionario <> 0 And Not {"Enviadas", "Rascunhos"}.Contains(F.Pasta))
 
             Lista_Funcionarios.Add(New FuncionariosBase() With {.Ordem = Item.Ordem_Funcionario, .Apelido = Item.Apelido_Funcionario})
         Next
 
-        Dim Tela_Select_Contatos = New AdicionarGruposFuncionariosControl(Tela_Raiz, Tela_em_Si, Lista_Funcionarios, False)
+        ' Gravavel: the picker's confirm button hands the employees of the groups chosen back (Antes_Fechar).
+        Dim Tela_Select_Contatos = New AdicionarGruposFuncionariosControl(Tela_Raiz, Tela_em_Si, Lista_Funcionarios, True)
 
         AddHandler Tela_Select_Contatos.Antes_Fechar, AddressOf Tela_Selecao_Contatos_Fechada
     End Sub

@@ -260,7 +260,7 @@ Public Class MessagesPanel
                     ' entries the contact goes in at index 2, ahead of the entry already there. An
                     ' empty list gives -1, which Collection.Insert rejects. This branch does no
                     ' duplicate check.
-                    CType(Tela_Nova_Mensagem.Mensagem.View_Mensagens_Funcionarios, Collections.ObjectModel.Collection(Of View_Mensagens_Funcionarios)).Insert(Tela_Nova_Mensagem.Mensagem.NView_Mensagens_Funcionarios.Count - 1, Func_Adicionado)
+                    CType(Tela_Nova_Mensagem.Mensagem.NView_Mensagens_Funcionarios, Collections.ObjectModel.Collection(Of View_Mensagens_Funcionarios)).Insert(Tela_Nova_Mensagem.Mensagem.NView_Mensagens_Funcionarios.Count - 1, Func_Adicionado)
 
                 ElseIf TypeOf CType(Lista_Contatos, ListBox).SelectedItem Is Ultimos_Acessos_Funcionarios Then
 
@@ -268,7 +268,7 @@ Public Class MessagesPanel
                     Func_Adicionado.Ordem_Funcionario = CType(CType(Lista_Contatos, ListBox).SelectedItem, Ultimos_Acessos_Funcionarios).Codigo_Inteiro
                     Func_Adicionado.Apelido_Funcionario = CType(CType(Lista_Contatos, ListBox).SelectedItem, Ultimos_Acessos_Funcionarios).Apelido
 
-                    CType(Tela_Nova_Mensagem.Mensagem.View_Mensagens_Funcionarios, Collections.ObjectModel.Collection(Of View_Mensagens_Funcionarios)).Insert(Tela_Nova_Mensagem.Mensagem.NView_Mensagens_Funcionarios.Count - 1, Func_Adicionado)
+                    CType(Tela_Nova_Mensagem.Mensagem.NView_Mensagens_Funcionarios, Collections.ObjectModel.Collection(Of View_Mensagens_Funcionarios)).Insert(Tela_Nova_Mensagem.Mensagem.NView_Mensagens_Funcionarios.Count - 1, Func_Adicionado)
 
                 Else
 
@@ -278,7 +278,7 @@ Public Class MessagesPanel
                         Func_Adicionado.Ordem_Funcionario = Func.Ordem_Funcionario
                         Func_Adicionado.Apelido_Funcionario = Func.Apelido
 
-                        CType(Tela_Nova_Mensagem.Mensagem.View_Mensagens_Funcionarios, Collections.ObjectModel.Collection(Of View_Mensagens_Funcionarios)).Insert(Tela_Nova_Mensagem.Mensagem.NView_Mensagens_Funcionarios.Count - 1, Func_Adicionado)
+                        CType(Tela_Nova_Mensagem.Mensagem.NView_Mensagens_Funcionarios, Collections.ObjectModel.Collection(Of View_Mensagens_Funcionarios)).Insert(Tela_Nova_Mensagem.Mensagem.NView_Mensagens_Funcionarios.Count - 1, Func_Adicionado)
 
                     Next
 

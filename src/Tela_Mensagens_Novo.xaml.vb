@@ -10,6 +10,7 @@ Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Funcoes
 Imports S9_Funcoes.Dialogo
 Imports S9_Funcoes.Mensagens
+Imports System.Collections.ObjectModel
 Imports System.Data.Entity
 Imports System.Windows
 Imports System.Windows.Controls
@@ -111,9 +112,12 @@ Partial Public Class Tela_Mensagens_Novo
 #Region " Botões "
 
     Private Sub _Busca_Para_Fechou_Tela(ByRef e As Adicionar_Funcionarios_EventArgs) Handles _Busca_Para_Funcionarios.Antes_Fechar
+        Adicionar_Destinatarios(e.Lista_Funcionarios)
     End Sub
 
+    ''' <summary>Opens the employees picker with the recipients already chosen.</summary>
     Private Sub Button_Busca_Funcionario_Click() Handles Button_Busca_Funcionario.Click
+        _Busca_Para_Funcionarios = New UC_Adicionar_Funcionarios(Tela_Raiz, Tela_Em_Si, New ObservableCollection(Of FuncionariosBase)(Destinatarios_Escolhidos()))
     End Sub
 
     Public Sub Button_Enviar_Click() Handles Button_Enviar.Click
@@ -124,8 +128,12 @@ Partial Public Class Tela_Mensagens_Novo
 
 #End Region
 
+    ''' <summary>A double click on a recent contact makes him a recipient (the screen's button clicks also reach here).</summary>
     Private Sub ListBox_Recentes_MouseClick(sender As Object, e As RoutedEventArgs)
-
+        If e.RoutedEvent IsNot Control.PreviewMouseDoubleClickEvent Then Exit Sub
+        Dim Recente = TryCast(ListBox_Recentes.SelectedItem, Ultimos_Acessos_Funcionarios)
+        If Recente Is Nothing Then Exit Sub
+        Adicionar_Destinatarios({New FuncionariosBase With {.Ordem = Recente.Codigo_Inteiro, .Apelido = Recente.Apelido}})
     End Sub
 
     Private Sub Tela_Mensagens_Novo_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
@@ -165,17 +173,40 @@ Partial Public Class Tela_Mensagens_Novo
 #Region " Eventos Controlador "
 
     Private Sub _Adicionar_Grupo_Funcionarios_Fechou_Tela(ByRef e As Adicionar_Funcionarios_EventArgs) Handles _Busca_Para_Grupo_Funcionarios.Antes_Fechar
+        Adicionar_Destinatarios(e.Lista_Funcionarios)
     End Sub
 
 #End Region
 
+    ''' <summary>Opens the employee groups picker; its confirm button (Gravavel) hands back the employees of the groups chosen.</summary>
     Private Sub Button_Busca_Grupo_Click() Handles Button_Busca_Grupo.Click
+        _Busca_Para_Grupo_Funcionarios = New AdicionarGruposFuncionariosControl(Tela_Raiz, Tela_Em_Si, New JaltaRio_Funcoes.JaltaRio.Async.AsyncObservableCollection(Of FuncionariosBase)(Destinatarios_Escolhidos()), True)
     End Sub
 
     Private Sub Button_Remover_Func_Click(sender As Object, e As RoutedEventArgs) Handles Button_Remover_Func.Click
+        If ListBox_Para.SelectedItem Is Nothing Then Exit Sub
+        _Controlador_Mensagens.Linha.NView_Mensagens_Funcionarios.Remove(CType(ListBox_Para.SelectedItem, View_Mensagens_Funcionarios))
     End Sub
 
     Private Sub Button_Remover_Todos_Click(sender As Object, e As RoutedEventArgs) Handles Button_Remover_Todos.Click
+        _Controlador_Mensagens.Linha.NView_Mensagens_Funcionarios.Clear()
+    End Sub
+
+    ''' <summary>The recipients of the message, as the pickers list them.</summary>
+    Private Function Destinatarios_Escolhidos() As IEnumerable(Of FuncionariosBase)
+        Return _Controlador_Mensagens.Linha.NView_Mensagens_Funcionarios.Where(Function(F) F.Ordem_Funcionario <> 0).
+            Select(Function(F) New FuncionariosBase With {.Ordem = F.Ordem_Funcionario, .Apelido = F.Apelido_Funcionario}).ToList()
+    End Function
+
+    ''' <summary>The employees chosen become recipients (those already recipients are skipped).</summary>
+    Private Sub Adicionar_Destinatarios(Funcionarios As IEnumerable(Of FuncionariosBase))
+        If Funcionarios Is Nothing Then Exit Sub
+        Dim Destinatarios = _Controlador_Mensagens.Linha.NView_Mensagens_Funcionarios
+        For Each Func In Funcionarios.ToList()
+            If Not Destinatarios.Any(Function(D) D.Ordem_Funcionario = Func.Ordem) Then
+                Destinatarios.Add(New View_Mensagens_Funcionarios With {.Ordem_Funcionario = Func.Ordem, .Apelido = Func.Apelido, .Apelido_Funcionario = Func.Apelido})
+            End If
+        Next
     End Sub
 
 #Region " Metodos "
