@@ -113,6 +113,10 @@ Partial Public Class Tela_Manutencao_Mensagens
             ' Which folders are loaded is decided only when the dialog closes, in
             ' Confirmacao_Outro_Usuario.
             AddHandler Dlg.Dialogo_Concluido, AddressOf Confirmacao_Outro_Usuario
+        Else
+            ' Any other user keeps up his own folders.
+            _Funcionario_Selecionado = Ambiente.Usuario_Atual.Instancia.Ordem
+            Pesquisar(_Funcionario_Selecionado)
         End If
 
     End Sub

@@ -83,7 +83,8 @@ Public Class UC_Manutencao_Mensagens_Define_Manter
 
     End Sub
 
-    Private Sub Button_Continuar_Click(sender As Object, e As RoutedEventArgs) Handles Button_Continuar.Click
+    ''' <summary>Deletes the messages of the folder that the options marked do not keep (the count shown), then goes back.</summary>
+    Private Async Sub Button_Continuar_Click(sender As Object, e As RoutedEventArgs) Handles Button_Continuar.Click
 
         Dim Manter_Quantidade As Integer = 0
 
@@ -104,6 +105,29 @@ Public Class UC_Manutencao_Mensagens_Define_Manter
             Manter_Periodo_Inicial = IdealSoftDatePicker_Inicial.Data_Selecionada
             Manter_Periodo_Final = IdealSoftDatePicker_Final.Data_Selecionada
         End If
+
+        With _Controlador_Mensagens
+            .Check_Tudo = False
+            .Check_Quantidade = Manter_Quantidade > 0
+            .Quantidade_Mensagens_Manter = Manter_Quantidade
+            .Check_Dias = Manter_Dias > 0
+            .Quantidade_Dias_Manter = Manter_Dias
+            .Check_Periodo = Manter_Periodo_Inicial.HasValue AndAlso Manter_Periodo_Final.HasValue
+            .Data_Inicio_Manter = Manter_Periodo_Inicial
+            .Data_Fim_Manter = Manter_Periodo_Final
+        End With
+
+        Try
+            Button_Continuar.IsEnabled = False
+            Await _Controlador_Mensagens.Apagar_Mensagens(_Ordem_Funcionario, _Pasta_Selecionada)
+        Catch ex As Exception
+            Button_Continuar.IsEnabled = True
+            S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message)
+            Exit Sub
+        End Try
+
+        ' The parent reads the folders again, with what is left.
+        _Tela_Pai.Remove_Define_Manutencao()
 
     End Sub
 

@@ -68,10 +68,22 @@ Public Class Mensagens_Testes
         Assert.Equal({2, 1}, Controlador.Mensagens_A_Apagar(Mensagens, Hoje))
 
         Controlador.Check_Dias = False
+        Controlador.Check_Periodo = True
         Controlador.Data_Inicio_Manter = New Date(2026, 3, 1)
         Controlador.Data_Fim_Manter = New Date(2026, 3, 9)
         Assert.Equal({3}, Controlador.Mensagens_A_Apagar(Mensagens, Hoje))
 
+        ' The upkeep screen's options add up: what any of them keeps stays (the newest one, and the 1st of March).
+        Controlador.Check_Quantidade = True
+        Controlador.Quantidade_Mensagens_Manter = 1
+        Controlador.Data_Fim_Manter = New Date(2026, 3, 1)
+        Assert.Equal({2}, Controlador.Mensagens_A_Apagar(Mensagens, Hoje))
+
+        ' No option marked, or Check_Tudo: nothing is kept.
+        Controlador.Check_Quantidade = False
+        Controlador.Check_Periodo = False
+        Assert.Equal({3, 2, 1}, Controlador.Mensagens_A_Apagar(Mensagens, Hoje))
+        Controlador.Check_Periodo = True
         Controlador.Check_Tudo = True
         Assert.Equal({3, 2, 1}, Controlador.Mensagens_A_Apagar(Mensagens, Hoje))
     End Sub

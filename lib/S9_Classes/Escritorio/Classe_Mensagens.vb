@@ -642,11 +642,13 @@ Public Class Classe_Mensagens
         End Set
     End Property
 
-    ''' <summary>What is kept of the folder: nothing (Check_Tudo), the newest messages (Check_Quantidade), those of the last
-    ''' days (Check_Dias) or those of a period (Data_Inicio_Manter to Data_Fim_Manter).</summary>
+    ''' <summary>What is kept of the folder: nothing (Check_Tudo), or what any rule marked keeps: the newest messages
+    ''' (Check_Quantidade), those of the last days (Check_Dias), those of a period (Check_Periodo: Data_Inicio_Manter
+    ''' to Data_Fim_Manter).</summary>
     Public Property Check_Tudo As Boolean
     Public Property Check_Quantidade As Boolean
     Public Property Check_Dias As Boolean
+    Public Property Check_Periodo As Boolean
     Public Property Quantidade_Mensagens_Manter As Integer
     Public Property Quantidade_Dias_Manter As Integer
     Public Property Data_Inicio_Manter As Date?
@@ -710,10 +712,17 @@ Public Class Classe_Mensagens
         Check_Tudo = Quais = 0
         Check_Quantidade = Quais = 1
         Check_Dias = Quais = 2
+        Check_Periodo = Quais = 3
         Valida_Campos_Gerenciador()
         Dim Ordem_Funcionario = CInt(Val(If(Detalhe_Funcionario.Valor_Salvar, 0)))
         If Ordem_Funcionario = 0 Then Throw New Campo_Obrigatorio_Branco("Funcionário")
-        Dim Pasta = Selecionado_Lista_Pastas.Pasta
+        Await Apagar_Mensagens(Ordem_Funcionario, Selecionado_Lista_Pastas.Pasta)
+        Pesquisar_Pastas_Funcionario_Gerenciador(Ordem_Funcionario)
+        Return True
+    End Function
+
+    ''' <summary>Deletes the employee's messages of the folder that the rules marked do not keep (Mensagens_A_Apagar).</summary>
+    Public Async Function Apagar_Mensagens(Ordem_Funcionario As Integer, Pasta As String) As Task
         Pasta_Atual = Pasta
         Dim Mensagens As List(Of View_Mensagens)
         Using Contexto = Novo_Contexto()
@@ -721,8 +730,6 @@ Public Class Classe_Mensagens
                 Where(Function(M) M.View_Mensagens_Funcionarios.Any(Function(C) C.Ordem_Funcionario = Ordem_Funcionario AndAlso C.Pasta = Pasta)).ToList()
         End Using
         Await Exclui_Mensagens_Gerenciador(Mensagens, Ordem_Funcionario)
-        Pesquisar_Pastas_Funcionario_Gerenciador(Ordem_Funcionario)
-        Return True
     End Function
 
     ''' <summary>Deletes the employee's copies of the listed messages (the folder's) that are not kept.</summary>
@@ -741,19 +748,22 @@ Public Class Classe_Mensagens
                         End Sub)
     End Function
 
-    ''' <summary>The Ordem of the messages not kept under the chosen rule (Hoje: the day the last days count from).</summary>
+    ''' <summary>
+    ''' The Ordem of the messages that no rule marked keeps (Hoje: the day the last days count from); a rule with no
+    ''' value (0 messages, 0 days, a period without both dates) keeps none.
+    ''' </summary>
     Public Function Mensagens_A_Apagar(Mensagens As IEnumerable(Of View_Mensagens), Hoje As Date) As List(Of Integer)
         Dim Lista = Mensagens.OrderByDescending(Function(M) M.Data_Envio).ToList()
-        Dim Mantidas As IEnumerable(Of View_Mensagens)
-        If Check_Tudo Then
-            Mantidas = {}
-        ElseIf Check_Quantidade Then
-            Mantidas = Lista.Take(Quantidade_Mensagens_Manter)
-        ElseIf Check_Dias Then
-            Dim Desde = Hoje.Date.AddDays(-(Quantidade_Dias_Manter - 1))
-            Mantidas = Lista.Where(Function(M) M.Data_Envio >= Desde)
-        Else
-            Mantidas = Lista.Where(Function(M) M.Data_Envio.Date >= Data_Inicio_Manter.Value.Date AndAlso M.Data_Envio.Date <= Data_Fim_Manter.Value.Date)
+        Dim Mantidas As New List(Of View_Mensagens)
+        If Not Check_Tudo Then
+            If Check_Quantidade Then Mantidas.AddRange(Lista.Take(Math.Max(Quantidade_Mensagens_Manter, 0)))
+            If Check_Dias AndAlso Quantidade_Dias_Manter > 0 Then
+                Dim Desde = Hoje.Date.AddDays(-(Quantidade_Dias_Manter - 1))
+                Mantidas.AddRange(Lista.Where(Function(M) M.Data_Envio >= Desde))
+            End If
+            If Check_Periodo AndAlso Data_Inicio_Manter.HasValue AndAlso Data_Fim_Manter.HasValue Then
+                Mantidas.AddRange(Lista.Where(Function(M) M.Data_Envio.Date >= Data_Inicio_Manter.Value.Date AndAlso M.Data_Envio.Date <= Data_Fim_Manter.Value.Date))
+            End If
         End If
         Dim Ordens_Mantidas = Mantidas.Select(Function(M) M.Ordem).ToList()
         Return Lista.Select(Function(M) M.Ordem).Where(Function(O) Not Ordens_Mantidas.Contains(O)).ToList()
