@@ -59,6 +59,33 @@ Public Class UC_Compromissos
         Me._Tela_Pai = Tela_Pai
         ' Must follow the assignment above, because reading Controlador goes through Tela_Pai.
         Me.DataContext = Controlador
+
+        ' The user's appointments are reminded of as they fall due, checked each minute while the board is up.
+        Lembrar_Compromissos()
+        _Lembrete.Start()
+    End Sub
+
+    Private WithEvents _Lembrete As New System.Windows.Threading.DispatcherTimer With {.Interval = TimeSpan.FromMinutes(1)}
+    Private ReadOnly _Controlador_Lembrete As New Classe_Compromissos
+    Private ReadOnly _Lembrados As New HashSet(Of Integer)
+
+    Private Sub _Lembrete_Tick(sender As Object, e As EventArgs) Handles _Lembrete.Tick
+        Lembrar_Compromissos()
+    End Sub
+
+    ''' <summary>Opens the reminder (Tela_Compromissos_Lembrar) of each of the user's appointments due and not reminded yet.</summary>
+    Private Sub Lembrar_Compromissos()
+        Try
+            For Each Compromisso In _Controlador_Lembrete.Compromissos_A_Lembrar(Ambiente.Usuario_Atual.Instancia.Ordem)
+                If _Lembrados.Add(Compromisso.Ordem) Then
+                    Dim Lembrete As New Tela_Compromissos_Lembrar(Compromisso.Ordem)
+                    Lembrete.Show()
+                End If
+            Next
+        Catch ex As Exception
+            ' The appointments could not be read (the database is out of reach): the next minute tries again.
+            ISDebug.Print(ex, "Lembrar_Compromissos")
+        End Try
     End Sub
 
 #End Region

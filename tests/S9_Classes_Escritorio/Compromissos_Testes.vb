@@ -32,6 +32,19 @@ Public Class Compromissos_Testes
     End Sub
 
     <Fact>
+    Public Sub Lembra_Os_Compromissos_Comecados_E_Nao_Terminados()
+        Dim Agora = New Date(2026, 3, 10, 9, 15, 0)
+        Dim Comecado As New View_Compromissos With {.Ordem = 1, .Hora_Inicial = Agora.AddMinutes(-15), .Hora_Final = Agora.AddMinutes(15)}
+        Dim Na_Hora As New View_Compromissos With {.Ordem = 2, .Hora_Inicial = Agora, .Hora_Final = Agora.AddMinutes(30)}
+        Dim Terminado As New View_Compromissos With {.Ordem = 3, .Hora_Inicial = Agora.AddHours(-1), .Hora_Final = Agora}
+        Dim Depois As New View_Compromissos With {.Ordem = 4, .Hora_Inicial = Agora.AddMinutes(1), .Hora_Final = Agora.AddHours(1)}
+
+        Dim Lembrar = Classe_Compromissos.A_Lembrar({Depois, Na_Hora, Terminado, Comecado}, Agora)
+
+        Assert.Equal({1, 2}, Lembrar.Select(Function(C) C.Ordem))
+    End Sub
+
+    <Fact>
     Public Sub Calendario_Divide_A_Meia_Hora_Antes_O_Compromisso_E_A_Sobra_Depois()
         Dim Item As New View_Compromissos With {.Hora_Inicial = New Date(2026, 3, 10, 9, 10, 0), .Hora_Final = New Date(2026, 3, 10, 10, 40, 0)}
         Assert.Equal({"10*", "90*", "20*"}, S9_Telas.Compromissos.Converters.Calculo_Tamanho_Calendario.Calcular_Tamanhos(Item))

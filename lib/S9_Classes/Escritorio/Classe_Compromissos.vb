@@ -109,6 +109,21 @@ Public Class Classe_Compromissos
         Return New List(Of Integer) From {Ordem_Funcionario_Selecionado}
     End Function
 
+    ''' <summary>The employee's appointments of today that are due (A_Lembrar) now.</summary>
+    Public Function Compromissos_A_Lembrar(Ordem_Funcionario As Integer) As List(Of View_Compromissos)
+        Dim Agora = Date.Now, Hoje = Date.Today, Amanha = Date.Today.AddDays(1)
+        Dim Do_Dia = Contexto_Lista.Set(Of View_Compromissos)().AsNoTracking().
+            Where(Function(C) C.Ordem_Funcionario = Ordem_Funcionario AndAlso C.Hora_Inicial >= Hoje AndAlso C.Hora_Inicial < Amanha).ToList()
+        Return A_Lembrar(Do_Dia, Agora)
+    End Function
+
+    ''' <summary>The appointments to be reminded of at the time Agora: those that have started and not ended, by start.</summary>
+    Public Shared Function A_Lembrar(Compromissos As IEnumerable(Of View_Compromissos), Agora As Date) As List(Of View_Compromissos)
+        Return Compromissos.Where(Function(C) C.Hora_Inicial.HasValue AndAlso C.Hora_Inicial.Value <= Agora AndAlso
+                                              (Not C.Hora_Final.HasValue OrElse C.Hora_Final.Value > Agora)).
+            OrderBy(Function(C) C.Hora_Inicial).ToList()
+    End Function
+
     ''' <summary>The employees' Ordem in a group's list ("3;5;8").</summary>
     Public Shared Function Ordens_Da_Lista(Lista As String) As List(Of Integer)
         Return If(Lista, "").Split({";"c, ","c, " "c}, StringSplitOptions.RemoveEmptyEntries).
@@ -129,9 +144,13 @@ Public Class Classe_Compromissos
 
 #Region "Gravação"
 
+    ''' <summary>A new appointment of the employee shown, in the half hour (a slot of the calendar) the clock is in, on the day shown.</summary>
     Public Overrides Sub Nova_Linha()
         MyBase.Nova_Linha()
         Linha.Ordem_Funcionario = Ordem_Funcionario_Selecionado
+        Dim Agora = Date.Now
+        Linha.Hora_Inicial = Data_Selecionada.Date.AddMinutes((Agora.Hour * 60 + Agora.Minute) \ 30 * 30)
+        Linha.Hora_Final = Linha.Hora_Inicial.Value.AddMinutes(30)
         Lista_Funcionarios_Copiar.Clear()
     End Sub
 
