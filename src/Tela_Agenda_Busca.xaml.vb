@@ -64,31 +64,27 @@ Partial Public Class DockableScreen
 		If Lista_Busca_Agenda.SelectedItems.Count <= 0 Then Return
 		Dim Linha As Agenda = Lista_Busca_Agenda.SelectedItem
 		If Linha Is Nothing Then Return
-		_Controlador_Agenda.Acha1(Linha.Ordem, , False)
-		_Tela_Agenda = New Tela_Agenda With {.Opacity = 0}
-		' The list behind is disabled while the editor is open and is enabled again in
-		' Remove_Nova_Agenda.
-		Tela_Em_Si.IsEnabled = False
-		' The overlay is added before the editor so that the editor is drawn above it.
-		Tela_Raiz.Children.Add(_Fundo_Cinza)
-		Tela_Raiz.Children.Add(_Tela_Agenda)
-		_Tela_Agenda.Exibir()
-		_Fundo_Cinza.Exibir()
+		Abre_Cadastro(Linha).Tela_Edicao.Editar(Linha.Ordem, Usar_Ordem:=True)
 	End Sub
+
+	''' <summary>
+	''' The agenda's register (Tela_Agenda) over this list, built as the agenda search builds it: configured with a
+	''' search of the agenda, whose controller it edits. The list behind is disabled while it is open; when it
+	''' closes the list is searched again.
+	''' </summary>
+	Private Function Abre_Cadastro(Registro As Agenda) As Tela_Busca_Simples(Of S9DbContext, Agenda, Agenda_Detalhes, Classe_Agenda, Tela_Agenda)
+		Dim Cadastro As New Tela_Busca_Simples(Of S9DbContext, Agenda, Agenda_Detalhes, Classe_Agenda, Tela_Agenda)(Tela_Raiz, Tela_Em_Si, Registro)
+		_Tela_Agenda = Cadastro.Tela_Edicao
+		AddHandler _Tela_Agenda.Unloaded, Sub() Buscar_Clicou_Lupa(Me, New RoutedEventArgs)
+		Return Cadastro
+	End Function
 
 	Private Sub B_Fechar_Click(sender As Object, e As RoutedEventArgs) Handles B_Fechar.Click
 		Fechar()
 	End Sub
 
 	Private Sub B_Novo_Click() Handles B_Novo.Click
-		_Controlador_Agenda.Nova_Linha()
-		If _Tela_Agenda Is Nothing Then _Tela_Agenda = New Tela_Agenda
-		_Tela_Agenda.Opacity = 0
-		Tela_Em_Si.IsEnabled = False
-		Tela_Raiz.Children.Add(_Fundo_Cinza)
-		Tela_Raiz.Children.Add(_Tela_Agenda)
-		_Tela_Agenda.Novo()
-		_Tela_Agenda.Exibir()
+		Abre_Cadastro(Nothing).Tela_Edicao.Novo()
 	End Sub
 
 	Private Sub Buscar_Clicou_Lupa(sender As Object, e As RoutedEventArgs) Handles Buscar.Clicou_Lupa

@@ -26,6 +26,16 @@ Public Class UC_Tela_Agenda_Aniversariantes_Mes
         ' Chamada necessária pelo designer.
         InitializeComponent()
 
+        ' The months to choose from, the current one chosen (its contacts listed by Mes_SelectionChanged).
+        Mes.ItemsSource = Globalization.CultureInfo.GetCultureInfo("pt-BR").DateTimeFormat.MonthNames.Take(12).ToList()
+        Mes.SelectedIndex = Date.Today.Month - 1
+
+    End Sub
+
+    ''' <summary>Lists the agenda's contacts born in the month chosen.</summary>
+    Private Sub Mes_SelectionChanged(sender As Object, e As System.Windows.Controls.SelectionChangedEventArgs) Handles Mes.SelectionChanged
+        If Mes.SelectedIndex < 0 Then Exit Sub
+        DataGrid_Aniversariantes.ItemsSource = New S9_Classes.Classe_Agenda().Aniversariantes_Mes(Mes.SelectedIndex + 1)
     End Sub
 
     Private Sub UC_Tela_Agenda_Aniversariantes_Mes_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded

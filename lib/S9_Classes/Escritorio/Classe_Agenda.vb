@@ -111,6 +111,19 @@ Public Class Classe_Agenda
                   Select(Function(A) A.Nome).FirstOrDefault(), "")
     End Function
 
+    ''' <summary>The entries the user sees (as the search) born in the month (1 to 12), by day and name: the birthdays panel's rows.</summary>
+    Public Function Aniversariantes_Mes(Mes As Integer) As List(Of View_Agenda_Agenda_Contatos)
+        Dim Usuario = Ordem_Usuario_Atual()
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID, False)
+            Dim Permitidos = Contexto.Set(Of View_Agenda_Funcionarios)().Where(Function(P) P.Ordem_Funcionario = Usuario).Select(Function(P) P.Ordem_Pai)
+            Dim Lidos = Contexto.Set(Of Agenda)().AsNoTracking().
+                Where(Function(A) (A.Ordem_Funcionario = Usuario OrElse Permitidos.Contains(A.Ordem)) AndAlso A.Nascimento.HasValue AndAlso A.Nascimento.Value.Month = Mes).
+                Select(Function(A) New With {A.Ordem, A.Nome, A.Nascimento, A.Telefone}).ToList()
+            Return Lidos.OrderBy(Function(A) A.Nascimento.Value.Day).ThenBy(Function(A) A.Nome).
+                Select(Function(A) New View_Agenda_Agenda_Contatos With {.Ordem = A.Ordem, .Nome = A.Nome, .Nascimento = A.Nascimento, .Telefone = A.Telefone}).ToList()
+        End Using
+    End Function
+
     ''' <summary>Reads the groups the entries are filed in.</summary>
     Public Sub Remonta_Lista_Grupos()
         Lista_Grupos.Clear()
