@@ -84,12 +84,19 @@ Partial Public Class DocumentosManutencaoScreen
     Private Sub _Controlador_Pesquisa_Concluida(sender As Object, e As Pesquisa_ConcluidaEventArgs) Handles _Controlador.Pesquisa_Concluida
         e.Handled = True
         Dispatcher.BeginInvoke(Sub()
-                                End Sub)
+                                   ' The found documents are counted per kind for the summary page; a search error is shown.
+                                   Remove_Espera_Circular_Pesquisa()
+                                   Controlador.Carrega_Dados_Resumo()
+                                   If e.Exception IsNot Nothing Then Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", e.Exception.Message, Icone:=Dialogo.Icones.Erro, Botao_Foco:=B_Buscar)
+                               End Sub)
 
     End Sub
 
 #Region "Metodos"
+    ''' <summary>Searches the stored documents (every employee's: this screen has no employee filter), as the register's maintenance does.</summary>
     Private Sub B_Buscar_Click() Handles B_Buscar.Click
+        Insere_Espera_Circular_Pesquisa()
+        Controlador.Pesquisar()
     End Sub
     Private Sub B_Apagar_Automatico_Click(sender As Object, e As RoutedEventArgs) Handles B_Apagar_Automatico.Click
         ' Stored in the WithEvents field so Dialogo_Concluido reaches the handler below. A new

@@ -88,7 +88,13 @@ Public Class Tela_Visualizar_Documento : Inherits JaltaRioControls.JaltaRioTela_
 
     End Sub
 
+    ''' <summary>Opens the document shown in the print preview, as the documents register prints it.</summary>
     Private Sub B_Imprimir_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles B_Imprimir.Click
+
+        With New Tela_Ver_Impressao(TXTextControl_Overlay.TextControl)
+            .Configurar(Menu_Pai, Item_Anterior, "Visualizador de Impressão", True)
+            .Desacoplar()
+        End With
 
     End Sub
 
