@@ -100,6 +100,11 @@ Public Class Tela_MalaDireta_Manutencao
 			Case Key.F1
 				Arquivos_Ajuda.Abrir_Ajuda(Tela_Enum)
 
+			Case Key.F2
+				' Focus leaves the cell being edited first, so its value is committed before saving.
+				B_Gravar.Focus()
+				Gravar_Alteracoes()
+
 			Case Key.F7
 				' F7 and F8 call the handlers directly, bypassing the button, so the IsEnabled
 				' check keeps the keys from stepping past the first or last page.
@@ -182,6 +187,10 @@ Public Class Tela_MalaDireta_Manutencao
 		End If
 	End Sub
 
+	Private Sub B_Gravar_Click(sender As Object, e As RoutedEventArgs) Handles B_Gravar.Click
+		Gravar_Alteracoes()
+	End Sub
+
 	Private Sub B_Refresh_Click(sender As Object, e As RoutedEventArgs) Handles B_Refresh.Click
 		Atualizar_Grid()
 
@@ -229,12 +238,20 @@ Public Class Tela_MalaDireta_Manutencao
 		Controlador.Pesquisar(False)
 	End Sub
 
+	''' <summary>Saves the rows edited in the grid; a failure is shown and the edits stay on the screen.</summary>
 	Private Sub Gravar_Alteracoes()
 		Insere_Espera_Circular_Pesquisa()
-		Controlador.Gravar_Lista()
+		Try
+			DataGrid_MalaDireta.CommitEdit()
+			Controlador.Gravar_Lista()
+		Catch ex As Exception
+			Remove_Espera_Circular_Pesquisa(Sub() Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Med, Nothing, B_Gravar))
+			Exit Sub
+		End Try
 		If Ambiente.Filial_Atual.Instancia.Gravar_Log Then
 			Grava_Log("Gravou / Alterou um registro", Funcoes_Util_Dados.Tipo_Log.Alterar, "Registros Gravados: " & Controlador.Lista.Count)
 		End If
+		Remove_Espera_Circular_Pesquisa()
 	End Sub
 
 	Private Sub Apagar_Linhas()
@@ -282,8 +299,9 @@ Public Class Tela_MalaDireta_Manutencao
 	''' </summary>
 	''' <param name="Descricao">Descrição do log a ser gravado</param>
 	Public Sub Grava_Log(ByVal Descricao As String, ByVal Tipo As Funcoes_Util_Dados.Tipo_Log, Optional Buscados As String = "")
-		' An empty Buscados logs the name of the current row instead.
-		Funcoes_Util_Dados.Gravar_Log(Funcoes_Util_Dados.Modulo_Log.Venda, Tela_Enum, Tipo, Funcoes_Util_Dados.Nivel_Log.Normal, Descricao, Controlador.Linha.Ordem, 0, If(Buscados = "", Controlador.Linha.Nome, Buscados), Ambiente.Filial_Atual.Instancia.Ordem)
+		' An empty Buscados logs the name of the current row instead (the grid's lists hold no current row).
+		Dim Linha = If(Controlador.Linha, New View_Mala_Direta_Manutencao)
+		Funcoes_Util_Dados.Gravar_Log(Funcoes_Util_Dados.Modulo_Log.Venda, Tela_Enum, Tipo, Funcoes_Util_Dados.Nivel_Log.Normal, Descricao, Linha.Ordem, 0, If(Buscados = "", Linha.Nome, Buscados), Ambiente.Filial_Atual.Instancia.Ordem)
 	End Sub
 
 End Class

@@ -90,6 +90,9 @@ Public Class Classe_Layout_Impressao_Relatorio_Etiqueta_Mala
         End Set
     End Property
 
+    ''' <summary>How many blank labels come before the first (labels of the sheet already used).</summary>
+    Public Property Etiquetas_Em_Branco As Integer
+
     ''' <summary>
     ''' Prints the labels with the layout Ordem_Layout: the quantity is checked here; the labels are read on another
     ''' thread and opened in the report preview, then Concluiu_Impressao, or Ocorreu_Erro on a failure.
@@ -117,6 +120,7 @@ Public Class Classe_Layout_Impressao_Relatorio_Etiqueta_Mala
                                                End Using
                                            End Function)
             If Etiquetas.Count = 0 Then Throw New Lista_Esta_Vazia("Mala Direta", "Não há destinatários na mala direta para imprimir.")
+            Etiquetas.InsertRange(0, Enumerable.Repeat("", Math.Max(Etiquetas_Em_Branco, 0)))
             Dim Modelo As New Modelo_Relatorio(Nome_Layout)
             Modelo.Coluna("Texto", "")
             Relatorio.Abrir(Etiquetas.Select(Function(T) New With {.Texto = T}).ToList(), Modelo, Titulo_Janela:="Etiquetas - " & Nome_Layout)
