@@ -9,7 +9,9 @@ Public Class Verificador_Noticias
     Public Delegate Sub Mudou_ValorEventHandler(ByVal Novo_Valor)
     Public Event Mudou_Valor As Mudou_ValorEventHandler
 
+    ''' <summary>Mirrors the feed into the local table on another thread; a change is told through Mudou_Valor.</summary>
     Public Async Sub Inicia_Verificador()
+        Await Task.Run(Sub() Atualiza_Valor())
     End Sub
 
     ''' <summary>
