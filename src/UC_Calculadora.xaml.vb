@@ -21,6 +21,8 @@ Public Class UC_Calculadora : Inherits JaltaRioControls.JaltaRioTela_Acoplavel
     Dim _Total As Double
     Private _Valor_Anterior As Double
     Private _Valor_Atual As Double
+    ''' <summary>The digits typed of _Valor_Atual since an operator (Calculadora_Digitacao); empty when the value was given otherwise.</summary>
+    Private _Texto_Digitado As String = ""
     Private _Ponto_Digitado As Boolean
     Private _Operacao_Atual As Operacoes
     ''' <summary>
@@ -88,15 +90,18 @@ Public Class UC_Calculadora : Inherits JaltaRioControls.JaltaRioTela_Acoplavel
             Exit Sub
         End If
 
-        ' Works on the culture string form of the Double, so -5 becomes "-" and then 0.
-        Dim Teste As String = Trim(_Valor_Atual)
-        Teste = Left(Teste, Len(Teste) - 1)
+        ' Works on the text typed (or the value's own), so -5 becomes "-" and then 0.
+        Dim Teste As String = Calculadora_Digitacao.Texto_Atual(_Texto_Digitado, _Valor_Atual)
+        If Teste <> "" Then Teste = Left(Teste, Len(Teste) - 1)
 
         If Teste = "" Or Teste = "-" Then
             _Valor_Atual = 0
+            _Texto_Digitado = ""
             _Ponto_Digitado = False
         Else
-            _Valor_Atual = Teste
+            _Texto_Digitado = Teste
+            _Valor_Atual = Calculadora_Digitacao.Valor(Teste)
+            _Ponto_Digitado = Teste.Contains(".")
         End If
 
         Atualiza_Tela()
@@ -104,11 +109,11 @@ Public Class UC_Calculadora : Inherits JaltaRioControls.JaltaRioTela_Acoplavel
     End Sub
 
     ''' <summary>
-    ''' The value is rebuilt from its own string form, so typing 1, 2, 3 goes "1", "12", "123". The
-    ''' 14-character cap matches the 14-digit limit in Faz_A_Conta.
+    ''' The value is rebuilt from the text typed, so typing 1, 2, 3 goes "1", "12", "123" and 1, point, 0, 5 goes
+    ''' "1.05". The 14-character cap matches the 14-digit limit in Faz_A_Conta.
     ''' </summary>
     Private Sub Numero_Digitado(Numero As Integer)
-        Dim Strinzona As String = Trim(_Valor_Atual)
+        Dim Strinzona As String = Calculadora_Digitacao.Texto_Atual(_Texto_Digitado, _Valor_Atual)
 
         If (Len(Strinzona) = 14) Then
             Beep()
@@ -121,17 +126,9 @@ Public Class UC_Calculadora : Inherits JaltaRioControls.JaltaRioTela_Acoplavel
         End If
 
         Try
-            If (_Proximo_Tem_Ponto = False) Then
-
-                Strinzona = Strinzona + CStr(Numero)
-                _Valor_Atual = CDbl(Strinzona)
-
-            Else
-                ' Only the first digit after the separator is added as tenths, for example 12 then
-                ' 5 gives 12.5. Later digits append to the string "12.5" in the current culture.
-                _Valor_Atual = CDbl(Strinzona) + Numero / 10
-                _Proximo_Tem_Ponto = False
-            End If
+            _Texto_Digitado = Calculadora_Digitacao.Digito(_Texto_Digitado, _Valor_Atual, Numero)
+            _Valor_Atual = Calculadora_Digitacao.Valor(_Texto_Digitado)
+            _Proximo_Tem_Ponto = False
 
         Catch ex As Exception
             _Overflow = True
@@ -354,6 +351,7 @@ Public Class UC_Calculadora : Inherits JaltaRioControls.JaltaRioTela_Acoplavel
         ' The result becomes the left operand, and entry starts again from 0.
         _Valor_Anterior = _Valor_Atual
         _Valor_Atual = 0
+        _Texto_Digitado = ""
         _Ponto_Digitado = False
         _Proximo_Tem_Ponto = False
 
@@ -375,6 +373,7 @@ Public Class UC_Calculadora : Inherits JaltaRioControls.JaltaRioTela_Acoplavel
         Atualiza_Lista(_Valor_Atual)
 
         Faz_A_Conta()
+        _Texto_Digitado = ""
         Atualiza_Tela()
 
         Atualiza_Lista("=" & _Valor_Atual)
@@ -442,6 +441,7 @@ Public Class UC_Calculadora : Inherits JaltaRioControls.JaltaRioTela_Acoplavel
         _Overflow = False
         _Valor_Anterior = 0
         _Valor_Atual = 0
+        _Texto_Digitado = ""
         _Operacao_Atual = Operacoes.Nada
 
         Atualiza_Tela()
@@ -468,7 +468,8 @@ Public Class UC_Calculadora : Inherits JaltaRioControls.JaltaRioTela_Acoplavel
             Exit Sub
         End If
 
-        ' The separator itself does not change the value. It only affects the next digit.
+        ' The separator itself does not change the value; it is kept in the text the next digits follow.
+        _Texto_Digitado = Calculadora_Digitacao.Ponto(_Texto_Digitado, _Valor_Atual)
         _Proximo_Tem_Ponto = True
         _Ponto_Digitado = True
     End Sub
@@ -549,6 +550,7 @@ Public Class UC_Calculadora : Inherits JaltaRioControls.JaltaRioTela_Acoplavel
     Private Sub B_InverteSinal_Click(sender As Object, e As RoutedEventArgs) Handles B_InverteSinal.Click
 
         _Valor_Atual = -_Valor_Atual
+        _Texto_Digitado = ""
 
         Atualiza_Tela()
 
