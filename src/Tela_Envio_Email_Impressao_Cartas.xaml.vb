@@ -357,6 +357,9 @@ Public Class Tela_Envio_Email_Impressao_Cartas
         _UC_Finalizar = Slider_Menu.Retorna_UserControl(Of UC_Envio_Email_Impressao_Cartas_Finalizar)()
         _UC_Finalizar.Tela_Pai = Me
 
+        ' The screen starts on a new letter.
+        Controlador.Nova_Linha()
+
         ' Set before the DirtyChecker starts, so the bound values are the baseline it treats as
         ' unchanged.
         DataContext = Controlador
@@ -374,6 +377,9 @@ Public Class Tela_Envio_Email_Impressao_Cartas
         ' Seta o Controle de Foco '
         ''''''''''''''''''''''
         _UC_Texto.Nome_Configuracao.Focus()
+
+        ' The screen is ready: its panels are joined to it and to the controller.
+        Tela_Em_Si.IsEnabled = True
 
     End Sub
 

@@ -43,6 +43,7 @@ Public Class UC_Envio_Email_Impressao_Cartas_Finalizar
                 _Controlador.Dispara_Emails_Mala_Direta()
             End If
         Catch ex As Exception
+            Cancela_Espera_Circular_Processo()
             S9_Funcoes.Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Atenção", ex.Message)
         End Try
     End Sub
@@ -108,12 +109,15 @@ Public Class UC_Envio_Email_Impressao_Cartas_Finalizar
     End Sub
 
     Private Sub _Controlador_Processo_Concluido() Handles _Controlador.Processo_Concluido
-        Cancela_Espera_Circular_Processo()
+        ' How many letters were printed or e-mails sent, once the spinner has gone.
+        Cancela_Espera_Circular_Processo(Sub() S9_Funcoes.Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Atenção", _Controlador.Mensagem_Envio))
     End Sub
 
 
     Private Sub B_Enviar_Emails_Click(sender As Object, e As RoutedEventArgs) Handles B_Enviar_Emails.Click
 
+        ' Each button sends its own kind (the confirmation and the process follow Tipo_Envio).
+        _Controlador.Controlador_Filtros_Email_Carta.Tipo_Envio = Ex_Enumeradores.Ler_Codigo(Enumerador.Tipo_Envio_Email_Carta.Email)
         Enviar_Emails(True)
 
     End Sub
@@ -146,6 +150,7 @@ Public Class UC_Envio_Email_Impressao_Cartas_Finalizar
 
     Private Sub B_Imprimir_Cartas_Click(sender As Object, e As RoutedEventArgs) Handles B_Imprimir_Cartas.Click
 
+        _Controlador.Controlador_Filtros_Email_Carta.Tipo_Envio = Ex_Enumeradores.Ler_Codigo(Enumerador.Tipo_Envio_Email_Carta.Carta)
         Imprimir_Cartas()
 
     End Sub

@@ -357,6 +357,7 @@ Public Class Menu_3_Principal
         Entrada(SubMenu_Fiscal_SAT, "Desbloquear SAT", "SAT_Desbloquear", Function() New Tela_SAT_Desbloquear)
         Entrada(Menu_Principal.Escritorio, "Mala Direta - Impressão de Etiquetas", "Mala_Direta_Etiquetas", Function() New Tela_MalaDireta_Impressao_Etiquetas)
         Entrada(Menu_Principal.Escritorio, "Mala Direta - Etiquetas por Layout", "Mala_Direta_Etiquetas_Layout", Function() New Tela_Rel_Imprimir_Etiqueta)
+        Entrada(Menu_Principal.Escritorio, "Envio de E-mails e Impressão de Cartas", "Envio_Email_Impressao_Cartas", Function() New Tela_Envio_Email_Impressao_Cartas)
         Entrada(Menu_Principal.Escritorio, "Envio Avulso", "Dados_Envio", Function() New Tela_Envio_Avulson)
         Menu_Principal.Escritorio.Items.Add(SubMenu_Escritorio_Bridge)
         Entrada(SubMenu_Escritorio_Bridge, "Exportar Movimentação", "Bridge_Exportar_Movimentacao", Function() New Tela_Bridge_Exportar_Movimentacao)

@@ -131,7 +131,7 @@ Public Class Classe_Configuracoes_Email
         End If
     End Sub
 
-    Private Shared Function Email_Valido(Email As String) As Boolean
+    Public Shared Function Email_Valido(Email As String) As Boolean
         Try
             Return New MailAddress(Email.Trim()).Address = Email.Trim()
         Catch ex As FormatException
