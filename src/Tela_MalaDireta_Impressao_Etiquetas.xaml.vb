@@ -15,7 +15,9 @@ Public Class Tela_MalaDireta_Impressao_Etiquetas
     Private _Espera As S9_Funcoes.Espera_Circular
 
     Private Sub Tela_MalaDireta_Impressao_Etiquetas_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
-        If DataContext IsNot Nothing Then Exit Sub
+        Static Carregada As Boolean
+        If Carregada Then Exit Sub
+        Carregada = True
         ' Every addressee, in the order of the list.
         _Controlador.Campo_Ordenacao = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Tipo_Relatorio_Impressao_Etiquetas_Ordem.Nenhum)
         _Controlador.Quantidade_Etiquetas = Integer.MaxValue

@@ -37,7 +37,8 @@ Public Class UC_Documentos_Gerenciador_Filtros_Busca
         e.Handled = True
         Dispatcher.BeginInvoke(
             Sub()
-                ' The search is over: the panel gives way to the documents found.
+                ' The search this panel started is over: the panel gives way to the documents found.
+                If _Espera_Circular_Pesquisa Is Nothing Then Exit Sub
                 Remove_Espera_Circular_Pesquisa(Sub() B_Voltar_Documento_Click())
             End Sub)
     End Sub
