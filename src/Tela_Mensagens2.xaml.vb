@@ -295,7 +295,7 @@ Public Class MessagesPanel
 
             End If
 
-            _Tela_Edicao.Mensagem.Envia_Propriedade_Alterada("Lista_Destinatarios")
+            _Tela_Edicao.Mensagem?.Envia_Propriedade_Alterada("Lista_Destinatarios")
 
         End If
 
