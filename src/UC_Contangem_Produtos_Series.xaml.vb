@@ -79,7 +79,7 @@ Public Class UC_Contagem_Produtos_Series
         If Me._Pesquisando Then Exit Sub
         Me._Pesquisando = True
         Dim Produto = Me.Contagem_Item.Ordem_Prod_Serv.GetValueOrDefault()
-        Dim Filial = S9_Ambiente.Ambiente.Filial_Atual.Instancia.Ordem
+        Dim Filial = CInt(S9_Ambiente.Ambiente.Filial_Atual.Instancia.Ordem)
         Me._Tela_Pesquisa = New Tela_Busca_Basicos(Of View_Prod_Serv_Series, View_Prod_Serv_Series)(
             Me.Tela_Raiz, Me.Tela_Em_Si, "Séries - Busca", Me.Button_Criar_Serie, Nothing, Me.TextBox_Serie.Text, Nothing,
             Function(S) S.Ordem_Prod_Serv = Produto AndAlso S.Ordem_Filial = Filial, {"Serie"}, "Serie", {"Serie"})

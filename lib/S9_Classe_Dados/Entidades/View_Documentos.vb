@@ -1,5 +1,3 @@
-Imports System.ComponentModel.DataAnnotations.Schema
-
 ''' <summary>
 ''' Row of the table View_Documentos: a stored document (the columns are those of Documentos).
 ''' </summary>
@@ -7,8 +5,7 @@ Public Class View_Documentos
     Inherits Documentos
 
     Private _Data_Alterar As Date?
-    ''' <summary>The new date typed on the documents maintenance for the selected documents (not stored).</summary>
-    <NotMapped>
+    ''' <summary>The date by which the document is to be changed (set by the documents maintenance): once past, it is expired.</summary>
     Public Property Data_Alterar As Date?
         Get
             Return _Data_Alterar

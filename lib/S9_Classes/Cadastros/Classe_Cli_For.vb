@@ -454,7 +454,7 @@ Public Class Classe_Cli_For
         End If
 
         If Filtro.Somente_Filial_Atual Then
-            Dim Filial = Ambiente.Filial_Atual.Instancia.Ordem
+            Dim Filial = Ordem_Filial_Atual()
             Consulta = Consulta.Where(Function(C) C.Ordem_Filial = Filial)
         End If
 

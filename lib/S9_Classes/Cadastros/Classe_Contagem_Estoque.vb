@@ -105,7 +105,7 @@ Public Class Classe_Contagem_Estoque
     End Sub
 
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
-        Dim Filial = Ambiente.Filial_Atual.Instancia.Ordem
+        Dim Filial = Ordem_Filial_Atual()
         Dim Texto = _Texto_Pesquisa
         Dim Numero As Integer
         Dim E_Numero = Integer.TryParse(Texto, Numero)
@@ -155,7 +155,7 @@ Public Class Classe_Contagem_Estoque
         Dim Texto = If(Descricao, "").Trim()
         If Texto = "" Then Return False
         Dim Ordem = If(Linha Is Nothing, 0, Linha.Ordem)
-        Dim Filial = Ambiente.Filial_Atual.Instancia.Ordem
+        Dim Filial = Ordem_Filial_Atual()
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
             Return Contexto.Set(Of Contagem_Estoque)().Any(Function(C) C.Descricao = Texto AndAlso C.Ordem <> Ordem AndAlso C.Ordem_Filial = Filial)
         End Using

@@ -732,7 +732,7 @@ Public Class Classe_ProdServ
         Dim Preco As Decimal? = Nothing
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
             If Considerar_Promocao Then
-                Dim Filial = Ambiente.Filial_Atual.Instancia.Ordem
+                Dim Filial = Ordem_Filial_Atual()
                 Dim Hoje = Date.Today
                 Preco = Contexto.Set(Of Prod_Serv_Promocao)().Where(Function(P) P.Ordem_Prod_Serv = Ordem_Prod_Serv AndAlso P.Ordem_Tabela_Preco = Ordem_Tabela_Preco AndAlso P.Ordem_Filial = Filial AndAlso
                                                                          (P.Data_Inicial Is Nothing OrElse P.Data_Inicial <= Hoje) AndAlso (P.Data_Final Is Nothing OrElse P.Data_Final >= Hoje)).

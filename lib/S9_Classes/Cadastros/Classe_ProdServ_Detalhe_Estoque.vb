@@ -124,7 +124,7 @@ Public Class Classe_ProdServ_Detalhe_Estoque
         Dim Lidos = Itens.OrderByDescending(Function(I) I.Movimento.Data).ToList()
         Dim Lista_Filiais = Contexto.Set(Of Filiais)().AsNoTracking().ToList()
         Dim Ordens = Lidos.Select(Function(I) I.Movimento.Ordem_Cli_For).Distinct().ToList()
-        Dim Pessoas = Contexto.Set(Of Cli_For_Movimento)().AsNoTracking().Where(Function(C) Ordens.Contains(C.Ordem)).ToList()
+        Dim Pessoas = Contexto.Set(Of Cli_For)().AsNoTracking().Where(Function(C) Ordens.Contains(C.Ordem)).ToList()
         Return Lidos.Select(Function(I) New Linha_Movimento With {
             .Ordem_Movimento = I.Movimento.Ordem, .Codigo = I.Movimento.Sequencia.ToString(), .Sequencia = I.Movimento.Sequencia,
             .Data_Emprestimo = I.Movimento.Data, .Quantidade = I.Item.Quantidade, .Saldo_Quantidade = I.Item.Saldo, .Observacao = I.Item.Observacao,

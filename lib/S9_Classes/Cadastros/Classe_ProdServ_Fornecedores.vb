@@ -14,7 +14,7 @@ Public Class Classe_ProdServ_Fornecedores
         If Ordem_Prod_Serv = 0 Then Exit Sub
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Lidos = (From F In Contexto.Set(Of Prod_Serv_Fornecedores)()
-                         Join C In Contexto.Set(Of Cli_For_Movimento)() On F.Ordem_Cli_For Equals C.Ordem
+                         Join C In Contexto.Set(Of Cli_For)() On F.Ordem_Cli_For Equals C.Ordem
                          Where F.Ordem_Prod_Serv = Ordem_Prod_Serv
                          Order By C.Nome
                          Select New With {C.Ordem, C.Codigo, C.Nome, C.Fone_1, C.Fone_2}).ToList()

@@ -20,7 +20,7 @@ Public Class Classe_ProdServ_Ultimas_Movimentacoes
     ''' <summary>Lists the movements of the product whose operation name holds Texto (all when blank); raises Pesquisa_Concluida.</summary>
     Public Overloads Sub Pesquisar(Texto As String)
         Dim Produto = Ordem_Prod_Serv
-        Dim Filial = Ambiente.Filial_Atual.Instancia.Ordem
+        Dim Filial = Ordem_Filial_Atual()
         Dim Linhas As List(Of sp_Prod_Serv_Ultimas_Movimentacoes_Result)
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
             Linhas = (From I In Contexto.Set(Of View_Movimento_Prod_Serv)()

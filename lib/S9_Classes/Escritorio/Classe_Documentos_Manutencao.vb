@@ -81,14 +81,14 @@ Public Class Classe_Documentos_Manutencao
         Pesquisar()
     End Sub
 
-    ''' <summary>Gives the documents the date typed on the selected one (View_Documentos.Data_Alterar).</summary>
+    ''' <summary>Gives the documents the date to change typed on the selected one (View_Documentos.Data_Alterar).</summary>
     Public Sub Alterar_Documentos_Data_Selecionada(Documentos As List(Of View_Documentos))
         If Documentos Is Nothing OrElse Documentos.Count = 0 Then Throw New Campo_Incorreto("Documentos", "Selecione ao menos um documento para alterar a data.")
         Dim Nova_Data = If(View_Documentos Is Nothing, Nothing, View_Documentos.Data_Alterar)
         If Not Nova_Data.HasValue Then Throw New Campo_Obrigatorio_Branco("Data")
         Dim Ordens = Documentos.Select(Function(D) D.Ordem).ToList()
         For Each Documento In Contexto_Linha.Set(Of View_Documentos)().Where(Function(D) Ordens.Contains(D.Ordem)).ToList()
-            Documento.Data_Cadastro = Nova_Data.Value
+            Documento.Data_Alterar = Nova_Data.Value
         Next
         Contexto_Linha.SaveChanges()
     End Sub

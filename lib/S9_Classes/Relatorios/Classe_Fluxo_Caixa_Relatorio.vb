@@ -90,7 +90,7 @@ Public Class Classe_Fluxo_Caixa_Relatorio
         Dim Credito = Classe_Financeiro_Contas_Filtros_v2.Codigo(Credito_Debito.Credito)
         Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Lancamentos = Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)().AsNoTracking().
-                Where(Function(L) L.Data_Emissao < Inicio AndAlso (Filial = 0 OrElse L.Ordem_Filial_Fluxo = Filial OrElse (L.Ordem_Filial_Fluxo = 0 AndAlso L.Ordem_Filial = Filial))).
+                Where(Function(L) L.Data_Emissao < Inicio AndAlso (Filial = 0 OrElse L.Ordem_Filial = Filial)).
                 Select(Function(L) New With {L.Credito_Debito, L.Valor}).ToList()
             Saldo_Inicial = Lancamentos.Sum(Function(L) If(L.Credito_Debito = Credito, L.Valor, -L.Valor))
         End Using
