@@ -76,10 +76,21 @@ Partial Public Class S9DbContext
     Private Sub Verificar_Base(Conexao As String)
         SyncLock _Bases_Verificadas
             If _Bases_Verificadas.Contains(Conexao) Then Exit Sub
-            Database.CreateIfNotExists()
+            If Database.CreateIfNotExists() Then
+                For Each Gatilho In Gatilhos
+                    Database.ExecuteSqlCommand(Gatilho)
+                Next
+            End If
             _Bases_Verificadas.Add(Conexao)
         End SyncLock
     End Sub
+
+    ''' <summary>
+    ''' The triggers the screens' SQL names, created with the tables: tg_Prod_Serv_Invalido refuses the deletion of a
+    ''' product, which only the product register does, with the trigger disabled for it (DISABLE / ENABLE TRIGGER).
+    ''' </summary>
+    Public Shared ReadOnly Property Gatilhos As String() = {
+        "CREATE TRIGGER tg_Prod_Serv_Invalido ON Prod_Serv INSTEAD OF DELETE AS RAISERROR(N'Um produto só pode ser apagado pelo seu cadastro.', 16, 1)"}
 
     ''' <summary>The date and time of the database server.</summary>
     Public Function MSSQL_GetDate() As Date
@@ -116,6 +127,8 @@ Partial Public Class S9DbContext
         Modelo.Types().Configure(Sub(Tabela) Tabela.HasKey("Ordem"))
         ' datetime2 holds every Date value, the empty one included.
         Modelo.Properties(Of DateTime)().Configure(Sub(Campo) Campo.HasColumnType("datetime2"))
+        ' A price table released to an employee: a row per table (Ordem, the table's) and employee.
+        Modelo.Entity(Of View_Funcionarios_Tab_Bloqueadas_Tabelas_Preco)().HasKey(Function(T) New With {T.Ordem, T.Ordem_Funcionario})
     End Sub
 
 End Class

@@ -13,7 +13,21 @@ Public Class S9DbContext_Testes
             Dim Tabelas = Objetos.MetadataWorkspace.GetItems(Of EntityContainer)(DataSpace.CSpace).Single().BaseEntitySets.OfType(Of EntitySet)().ToList()
 
             Assert.Equal(S9DbContext.Tipos_Entidades().Select(Function(T) T.Name).OrderBy(Function(N) N), Tabelas.Select(Function(T) T.ElementType.Name).OrderBy(Function(N) N))
-            Assert.All(Tabelas, Sub(T) Assert.Equal({"Ordem"}, T.ElementType.KeyMembers.Select(Function(K) K.Name)))
+            Assert.All(Tabelas.Where(Function(T) T.Name <> "View_Funcionarios_Tab_Bloqueadas_Tabelas_Preco"), Sub(T) Assert.Equal({"Ordem"}, T.ElementType.KeyMembers.Select(Function(K) K.Name)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Esquema_Criado_Tem_O_Gatilho_Dos_Produtos_E_A_Tabela_Liberada_A_Cada_Funcionario()
+        Versao_Fixa.Registrar()
+        Using Contexto As New S9DbContext(Sem_Servidor.Conexao)
+            Dim Script = DirectCast(Contexto, IObjectContextAdapter).ObjectContext.CreateDatabaseScript()
+
+            ' The product register deletes with DISABLE / ENABLE TRIGGER tg_Prod_Serv_Invalido ON Prod_Serv.
+            Assert.Contains("create table [dbo].[Prod_Serv] (", Script)
+            Assert.Contains(S9DbContext.Gatilhos, Function(G) G.StartsWith("CREATE TRIGGER tg_Prod_Serv_Invalido ON Prod_Serv INSTEAD OF DELETE "))
+            ' Releasing a price table to every employee writes the table's Ordem once per employee.
+            Assert.Matches("create table \[dbo\]\.\[View_Funcionarios_Tab_Bloqueadas_Tabelas_Preco\] \(\s+\[Ordem\] \[int\] not null,[^;]*primary key \(\[Ordem\], \[Ordem_Funcionario\]\)", Script)
         End Using
     End Sub
 

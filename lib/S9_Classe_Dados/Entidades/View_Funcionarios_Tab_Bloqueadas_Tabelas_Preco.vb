@@ -1,7 +1,8 @@
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
-''' Row of the table View_Funcionarios_Tab_Bloqueadas_Tabelas_Preco.
+''' Row of the table View_Funcionarios_Tab_Bloqueadas_Tabelas_Preco: a price table (Ordem, the table's) released to an
+''' employee (Ordem_Funcionario); the two are its key.
 ''' </summary>
 Public Class View_Funcionarios_Tab_Bloqueadas_Tabelas_Preco
     Inherits BindableBase
