@@ -20,6 +20,12 @@ Public Class Tela_Detalhe_Tipo_Prod_Grade
 
     End Sub
 
+    ''' <summary>The grade read is the product's.</summary>
+    Protected Overrides Sub Pesquisar()
+        Controlador.Ordem_Prod_Serv = Prod_Serv.Ordem
+        MyBase.Pesquisar()
+    End Sub
+
     ''' <summary>
     ''' Binding paths are Prod_Serv_Grade property names; WPF bindings do not throw on a wrong path,
     ''' so a renamed property leaves its column empty.

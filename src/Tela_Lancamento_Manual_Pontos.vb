@@ -54,6 +54,17 @@ Partial Public Class Tela_Lancamento_Manual_Pontos
 
 #Region "DirtyChecker"
 
+	Private _Carregada As Boolean
+
+	''' <summary>On the first load the change checker starts over the entry's fields and the customer gets the focus.</summary>
+	Private Sub Tela_Lancamento_Manual_Pontos_Loaded(sender As Object, e As System.Windows.RoutedEventArgs) Handles Me.Loaded
+		If _Carregada Then Exit Sub
+		_Carregada = True
+		DChecker.Container = Conteudo
+		DChecker.Start()
+		Text_Cliente.Focus()
+	End Sub
+
 	Private Sub _DChecker_DirtyChanged(sender As System.Windows.DependencyObject, e As S9_DirtyChecker.DirtyChangedEventArgs) Handles DChecker.DirtyChanged
 		' The save button is enabled only while there are unsaved edits.
 		B_Gravar.IsEnabled = e.Dirty
@@ -64,7 +75,20 @@ Partial Public Class Tela_Lancamento_Manual_Pontos
 #Region "Erro ViewModel"
 
 	Private Sub Ocorreu_Erro(ex As System.Exception)
-
+		' A required or wrong field is marked and gets the focus; any other failure is shown on the save button.
+		Dim Controle_Foco As Object = B_Gravar
+		Dim Campo As String = ""
+		If TypeOf ex Is S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco Then Campo = CType(ex, S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco).Nome_Campo
+		If TypeOf ex Is S9_Excecao.Excecoes.Validacao.Campo_Incorreto Then Campo = CType(ex, S9_Excecao.Excecoes.Validacao.Campo_Incorreto).Nome_Campo
+		Select Case Campo
+			Case "Filial" : Controle_Foco = Text_Filial
+			Case JaltaRio_Funcoes.Ex_Enumeradores.Ler_Nome(Enumerador.Tipos_Cliente.Cliente) : Controle_Foco = Text_Cliente
+			Case "Descrição" : Controle_Foco = Text_Descricao
+			Case "Tipo" : Controle_Foco = Combo_Valor
+			Case "Valor" : Controle_Foco = Text_Valor
+		End Select
+		If Controle_Foco IsNot B_Gravar Then Controle_Foco.Mensagem_Erro = ex.Message
+		Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, If(Campo = "", "Erro", "Atenção"), ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Controle_Foco, Nothing, "", TextAlignment.Center, False, True, False)
 	End Sub
 
 #End Region

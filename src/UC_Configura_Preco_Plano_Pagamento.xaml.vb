@@ -200,6 +200,11 @@ Public Class UC_Configura_Preco_Plano_Pagamento
         e.Handled = True
     End Sub
 
+    ''' <summary>Checking "Parcelas Iguais" opens the equal installments entry over the price table screen.</summary>
+    Private Sub Check_Parc_Iguais_Checked(sender As Object, e As RoutedEventArgs) Handles Check_Parc_Iguais.Checked
+        Tela_Pai.Abrir_Parcelas_Iguais()
+    End Sub
+
     Private Sub B_Incluir_Autom_Click(sender As Object, e As RoutedEventArgs) Handles B_Incluir_Autom.Click
         Async_Gravar_Click()
     End Sub

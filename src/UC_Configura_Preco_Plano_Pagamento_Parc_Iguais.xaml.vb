@@ -21,6 +21,8 @@ Public Class UC_Configura_Preco_Plano_Pagamento_Parc_Iguais
 
         _Controlador_Divisao = Tela_Pai.Controlador.Controlador_Configura_Tabela_Divisao
         _Controlador_Divisao.Limpar_Dados_Parcelas_Iguais()
+        ' The fields edit the model installment (Linha) the equal installments are made from.
+        Me.DataContext = _Controlador_Divisao
 
         _DChecker = New DirtyChecker
 
@@ -43,6 +45,8 @@ Public Class UC_Configura_Preco_Plano_Pagamento_Parc_Iguais
 
         If _DChecker.Confirma_Cancelar_Alteracoes(Me.B_Gravar, "Existem alterações não gravadas. Deseja sair assim mesmo?", False) = False Then Exit Sub
 
+        Tela_Pai.Fechar_Tela_Configurar_Preço()
+
     End Sub
     Private Sub B_Gravar_Click() Handles B_Gravar.Click
         Async_Gravar_Click()
@@ -54,7 +58,22 @@ Public Class UC_Configura_Preco_Plano_Pagamento_Parc_Iguais
     Private Async Sub Async_Gravar_Click()
 
         'Chamando a rotina da classe
-        Await Task.Run(Sub() _Controlador_Divisao.Adiciona_Parcelas_Iguais(Nothing))
+        ' The list is changed on this screen's Dispatcher, as the page's grid shows it; a refused model is told and
+        ' the entry stays open.
+        _Controlador_Divisao.Linha.Ordem_Configuracao_Tabela = Tela_Pai.Controlador.Linha.Ordem
+        Dim Erro As Exception = Nothing
+        Try
+            Await Task.Run(Sub() _Controlador_Divisao.Adiciona_Parcelas_Iguais(Me.Dispatcher))
+        Catch ex As Exception
+            Erro = ex
+        End Try
+        If Erro IsNot Nothing Then
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", Erro.Message, , , , , , , Dividir_Parc)
+            Exit Sub
+        End If
+
+        ' The new plan is something to save with the table.
+        Tela_Pai.B_Gravar.IsEnabled = True
 
         'Fecha a tela
         Call Tela_Pai.Fechar_Tela_Configurar_Preço()

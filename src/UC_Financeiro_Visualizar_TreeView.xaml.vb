@@ -105,6 +105,13 @@ Public Class UC_Financeiro_Visualizar_TreeView
         e.Handled = True
         Me.Dispatcher.BeginInvoke(
             Sub()
+                ' The accounts read become the tree, with the account asked marked; the wait circle goes.
+                If e.Exception Is Nothing Then
+                    Me.Controlador.Ordem_Conta = _Pesquisa_Ordem_Conta
+                    Me.Controlador.Contas = Me.Controlador_Financeiro_Busca.Lista.Cast(Of S9_Classe_Dados.Financeiro_Contas)().ToList()
+                    Me.Pesquisar()
+                End If
+                Modulo_Animacoes.Ocultar_Tela(_Espera_Pesquisa_Relacionamento, 300, 0, True, Nothing, False, Nothing)
             End Sub)
     End Sub
 
@@ -188,6 +195,7 @@ Public Class UC_Financeiro_Visualizar_TreeView
 
         End If
 
+        Me.Controlador.Arvore_Principal = Items
         Me.Controlador.Seleciona_Parcela(Items(0).Sub_Items)
 
     End Sub

@@ -72,7 +72,7 @@ Public Class UC_Nova_Divisao_Custos_Departamento
         If Not _DChecker.Confirma_Cancelar_Alteracoes(
                 B_Gravar_Nova_Divisao, "Existem alterações não gravadas. Deseja sair assim mesmo?") Then Exit Sub
         'Fechar a tela
-        IsEnabled = False
+        Modulo_Animacoes.Ocultar_Tela(Me, 300, 0, True, Nothing, False, Nothing)
 
     End Sub
 

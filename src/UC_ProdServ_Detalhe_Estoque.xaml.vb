@@ -275,6 +275,17 @@ Public Class ProdServStockView
 
     End Sub
 
+    ''' <summary>
+    ''' A double click on a line opens the product information (UC_Informacoes_Produto: its purchases and open loans) of
+    ''' the line's size, colour and edition.
+    ''' </summary>
+    Private Sub Grid_Estoque_MouseDoubleClick(sender As Object, e As MouseButtonEventArgs) Handles Grid_Estoque.MouseDoubleClick
+        Dim Item = TryCast(Grid_Estoque.SelectedItem, Classe_ProdServ_Detalhe_Estoque.Retorno_Busca)
+        If Item Is Nothing Then Exit Sub
+        Dim Tela As New UC_Informacoes_Produto(Item.Ordem_Prod_Serv, Item.Ordem_Tamanho, Item.Ordem_Cor, Item.Ordem_Edicao)
+        S9_Funcoes.Modulo_Animacoes.Exibir_Tela(Tela, Tela_Raiz, Tela_Em_Si, True, 300, 0, True)
+    End Sub
+
     Private Sub Coluna_Emprestimos_Entrada_Botao_Click(ByVal Sender As Object, ByVal e As JaltaRioControls.Botao_Clicado_EventArgs)
 
         Dim Item As Classe_ProdServ_Detalhe_Estoque.Retorno_Busca = CType(e.Item, Classe_ProdServ_Detalhe_Estoque.Retorno_Busca)

@@ -1,3 +1,4 @@
+Imports System.ComponentModel.DataAnnotations.Schema
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
@@ -65,5 +66,13 @@ Public Class Prod_Serv_Grade
             SetProperty(_Ordem_Tamanho, value)
         End Set
     End Property
+
+    ''' <summary>The names of the size and colour and the stock of the item, as the grade list shows them (not stored).</summary>
+    <NotMapped>
+    Public Property Nome_Tamanho As String
+    <NotMapped>
+    Public Property Nome_Cor As String
+    <NotMapped>
+    Public Property Estoque As Decimal
 
 End Class

@@ -66,4 +66,15 @@ Public Class View_Centro_Custo_Departamento
         End Set
     End Property
 
+    Private _Percentual As Decimal
+    ''' <summary>The department's share of the cost centre's costs, in percent.</summary>
+    Public Property Percentual As Decimal
+        Get
+            Return _Percentual
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Percentual, value)
+        End Set
+    End Property
+
 End Class

@@ -1,9 +1,13 @@
 Imports S9_Ambiente
 Imports S9_Classe_Dados
+Imports S9_Excecao.Excecoes.Validacao
+Imports S9_Utilitarios_Dados
 
 ''' <summary>
 ''' The split of a cost centre among departments (rows View_Centro_Custo_Departamento of the centre): an editable
-''' list in which a department added is inserted and one removed is deleted when the list is written.
+''' list in which a department added is inserted and one removed is deleted when the list is written. One department's
+''' share of the centre's costs (Percentual) is edited as Linha (UC_Nova_Divisao_Custos_Departamento), the department
+''' chosen in Detalhe_Departamento, and written at once: the shares of a centre add up to 100% at most.
 ''' </summary>
 Public Class Classe_Centro_Custo_Departamento
     Inherits S9Classe_Dados(Of View_Centro_Custo_Departamento)
@@ -23,6 +27,48 @@ Public Class Classe_Centro_Custo_Departamento
         For Each Departamento In Lidos.OrderBy(Function(D) D.Nome_Departamento)
             Lista.Add(Departamento)
         Next
+    End Sub
+
+    Public ReadOnly Property Detalhe_Departamento As New Detalhes_Sub_Tabela(Of Departamentos, View_Centro_Custo_Departamento)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+
+    ''' <summary>A new share of the cost centre Ordem_Centro_Custo, with no department chosen.</summary>
+    Public Overloads Sub Nova_Linha(Ordem_Centro_Custo As Integer)
+        MyBase.Nova_Linha()
+        Linha.Ordem_Centro_Custo = Ordem_Centro_Custo
+        Detalhe_Departamento.Inicializar()
+    End Sub
+
+    ''' <summary>Whether the department chosen already has a share of the centre (another row than Linha).</summary>
+    Public ReadOnly Property Departamento_JaExisteNaLista As Boolean
+        Get
+            Dim Departamento = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Departamento)
+            If Linha Is Nothing OrElse Departamento = 0 Then Return False
+            Dim Centro = Linha.Ordem_Centro_Custo, Ordem = Linha.Ordem
+            Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+                Return Contexto.Set(Of View_Centro_Custo_Departamento)().Any(Function(D) D.Ordem_Centro_Custo = Centro AndAlso D.Ordem_Departamento = Departamento AndAlso D.Ordem <> Ordem)
+            End Using
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Writes the share (Linha) of the department chosen: the centre (written first), department and a share above 0
+    ''' and up to 100 are required, and the centre's shares, this one included, may not pass 100%.
+    ''' </summary>
+    Public Overrides Sub Gravar_Linha()
+        Dim Departamento = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Departamento)
+        If Linha Is Nothing OrElse Linha.Ordem_Centro_Custo = 0 Then Throw New Campo_Obrigatorio_Branco("Código Centro de Custo")
+        If Departamento = 0 Then Throw New Campo_Obrigatorio_Branco("Departamento")
+        If Linha.Percentual <= 0 Then Throw New Campo_Obrigatorio_Branco("Percentual")
+        If Linha.Percentual > 100D Then Throw New Valor_Fora_Limites("Percentual", 0D, 100D, "O percentual deve estar entre 0 e 100.")
+        Dim Centro = Linha.Ordem_Centro_Custo, Ordem = Linha.Ordem
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Outros = Contexto.Set(Of View_Centro_Custo_Departamento)().Where(Function(D) D.Ordem_Centro_Custo = Centro AndAlso D.Ordem <> Ordem).Select(Function(D) D.Percentual).ToList()
+            If Outros.Sum() + Linha.Percentual > 100D Then Throw New Valor_Fora_Limites("Limite", 0D, 100D - Outros.Sum())
+        End Using
+        Linha.Ordem_Departamento = Departamento
+        Linha.Codigo_Departamento = CStr(Detalhe_Departamento.Valor_Chave)
+        Linha.Nome_Departamento = CStr(Detalhe_Departamento.Valor_Detalhe)
+        MyBase.Gravar_Linha()
     End Sub
 
     ''' <summary>Takes out of the list the department row whose Ordem is Ordem (deleted when the list is written).</summary>

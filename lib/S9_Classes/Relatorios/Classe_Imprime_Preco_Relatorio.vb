@@ -354,18 +354,18 @@ Public Class Classe_Imprime_Preco_Relatorio
         Relatorio.Abrir(Linhas, Modelo())
     End Sub
 
-    ''' <summary>The file C:\SHOP9\CADTXT.TXT for the Filizola and Urano scales (see Monta_Linhas_Balanca).</summary>
+    ''' <summary>The file CADTXT.TXT for the Filizola and Urano scales (see Monta_Linhas_Balanca).</summary>
     Public Sub Gera_Arquivo_Balanca_Filizola_Urano()
         Gera_Arquivo_Balanca("CADTXT.TXT", False)
     End Sub
 
-    ''' <summary>The file C:\SHOP9\TXITENS.TXT for the Toledo scales (see Monta_Linhas_Balanca).</summary>
+    ''' <summary>The file TXITENS.TXT for the Toledo scales (see Monta_Linhas_Balanca).</summary>
     Public Sub Gera_Arquivo_Balanca_Toledo()
         Gera_Arquivo_Balanca("TXITENS.TXT", True)
     End Sub
 
     ''' <summary>
-    ''' Writes the scale's item file in C:\SHOP9 (made when missing) for the products of the filters sold by weight, with
+    ''' Writes the scale's item file in the program's folder (Sistema.StartUpPath, made when missing) for the products of the filters sold by weight, with
     ''' their price in the one price table chosen; the products that could not go in it are then given as the error.
     ''' </summary>
     Private Sub Gera_Arquivo_Balanca(Arquivo As String, Toledo As Boolean)
@@ -380,8 +380,8 @@ Public Class Classe_Imprime_Preco_Relatorio
             Dim Precos = Contexto.Set(Of Prod_Serv_Precos)().AsNoTracking().Where(Function(T) T.Ordem_Tabela_Preco = Tabela AndAlso Ordens.Contains(T.Ordem_Prod_Serv)).ToList()
             Linhas = Monta_Linhas_Balanca(Produtos.ToList(), Precos, Tabela, Toledo, Nao_Imprimir_Prod_Preco_Zero, Erros)
         End Using
-        IO.Directory.CreateDirectory("C:\SHOP9")
-        IO.File.WriteAllLines(IO.Path.Combine("C:\SHOP9", Arquivo), Linhas, Text.Encoding.GetEncoding(1252))
+        IO.Directory.CreateDirectory(Ambiente.Sistema.StartUpPath)
+        IO.File.WriteAllLines(IO.Path.Combine(Ambiente.Sistema.StartUpPath, Arquivo), Linhas, Text.Encoding.GetEncoding(1252))
         If Erros.Count > 0 Then Throw New Exception(String.Join(vbNewLine, Erros))
     End Sub
 

@@ -26,6 +26,13 @@ Public Class Comando
         End RaiseEvent
     End Event
 
+    ''' <summary>Whether the command may run now (as its button shows it); a shortcut key checks it first.</summary>
+    Public ReadOnly Property Pode_Executar As Boolean
+        Get
+            Return CanExecute(Nothing)
+        End Get
+    End Property
+
     Public Function CanExecute(parameter As Object) As Boolean Implements ICommand.CanExecute
         Return _Pode_Executar Is Nothing OrElse _Pode_Executar()
     End Function

@@ -1,0 +1,52 @@
+Imports S9_Ambiente
+Imports S9_Classe_Dados
+
+''' <summary>
+''' The grade list of a product (Tela_Detalhe_Tipo_Prod_Grade): its items of size and colour (Ordem_Prod_Serv), each with
+''' the names of its size and colour and its stock at the current branch (what the effected movements left, as the stock
+''' detail counts it), by size and colour.
+''' </summary>
+Public Class Classe_Movimento_Prod_Serv_Grade
+    Inherits S9Classe_Dados(Of Prod_Serv_Grade)
+
+    Public Sub New()
+        MyBase.New(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+    End Sub
+
+    Public Property Ordem_Prod_Serv As Integer
+
+    ''' <summary>With no search given, reads the product's grade with the names and stock (the page Pagina).</summary>
+    Public Overrides Sub Executa_Pesquisa(Optional Consulta As IQueryable = Nothing, Optional Pagina As Integer = 0, Optional Atualizar As Boolean = False,
+                                          Optional Sem_Rastreamento As Boolean = False, Optional Acrescentar As Boolean = False,
+                                          Optional Selecionar_Primeira As Boolean = False, Optional Sem_Evento As Boolean = False)
+        If Consulta Is Nothing Then Consulta = Ler_Grade().AsQueryable()
+        MyBase.Executa_Pesquisa(Consulta, Pagina, Atualizar, Sem_Rastreamento, Acrescentar, Selecionar_Primeira, Sem_Evento)
+    End Sub
+
+    Private Function Ler_Grade() As List(Of Prod_Serv_Grade)
+        Dim Produto As Integer? = Ordem_Prod_Serv
+        Dim Filial = If(Ambiente.Filial_Atual.Instancia Is Nothing, 0, Ambiente.Filial_Atual.Instancia.Ordem)
+        Dim Estoque As New Classe_ProdServ_Detalhe_Estoque
+        Estoque.Pesquisar(Ordem_Prod_Serv, 3)
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Itens = Contexto.Set(Of Prod_Serv_Grade)().AsNoTracking().Where(Function(G) G.Ordem_Prod_Serv = Produto).ToList()
+            Dim Nomes_Tamanhos = Contexto.Set(Of Tamanhos)().AsNoTracking().ToDictionary(Function(T) T.Ordem, Function(T) T.Nome)
+            Dim Nomes_Cores = Contexto.Set(Of Cores)().AsNoTracking().ToDictionary(Function(C) C.Ordem, Function(C) C.Nome)
+            Return Montar_Grade(Itens, Nomes_Tamanhos, Nomes_Cores, Estoque.Lista.Cast(Of Classe_ProdServ_Detalhe_Estoque.Retorno_Busca)().Where(Function(L) L.Ordem_Filial = Filial))
+        End Using
+    End Function
+
+    ''' <summary>The items with the names of their size and colour and their stock (of the lines given), by size and colour.</summary>
+    Public Shared Function Montar_Grade(Itens As IEnumerable(Of Prod_Serv_Grade), Tamanhos As IDictionary(Of Integer, String), Cores As IDictionary(Of Integer, String),
+                                        Estoques As IEnumerable(Of Classe_ProdServ_Detalhe_Estoque.Retorno_Busca)) As List(Of Prod_Serv_Grade)
+        For Each Item In Itens
+            Dim Nome As String = Nothing
+            Item.Nome_Tamanho = If(Tamanhos.TryGetValue(Item.Ordem_Tamanho, Nome), Nome, "")
+            Item.Nome_Cor = If(Cores.TryGetValue(Item.Ordem_Cor, Nome), Nome, "")
+            Dim Tamanho = Item.Ordem_Tamanho, Cor = Item.Ordem_Cor
+            Item.Estoque = Estoques.Where(Function(E) E.Ordem_Tamanho = Tamanho AndAlso E.Ordem_Cor = Cor).Sum(Function(E) E.Estoque_Atual)
+        Next
+        Return Itens.OrderBy(Function(I) I.Nome_Tamanho).ThenBy(Function(I) I.Nome_Cor).ToList()
+    End Function
+
+End Class
