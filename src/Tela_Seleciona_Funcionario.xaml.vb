@@ -1,3 +1,5 @@
+Imports S9_Classes
+
 Partial Public Class Tela_Seleciona_Funcionario
     Inherits System.Windows.Controls.UserControl
 

@@ -40,6 +40,9 @@ Public Class UC_NFe_Destinadas_Consultas_Notas_Sefaz
 
         For Each Item In (From obj In DirectCast(DataGrid_Retorno.Itens_Selecionados, IEnumerable).Cast(Of S9_Classe_Dados.NFe_Destinadas))
 
+            ' Each note chosen is the one asked.
+            Me.Controlador.Item_Selecionado = Item
+
             Dim retorno = Await Me.Controlador.Consultas.Manifestacao.Classe_Popular(
                 Identificador_do_Leiaute:="ConsultaPorEventos",
                 Qtd_Documentos_a_Consultar:="1", Id_Evento_com_50_Digitos:="", Valor_do_Filtro_de_Descricao_do_Evento:="")

@@ -121,6 +121,15 @@ Partial Public Class UC_NFe_Destinadas_Manifestacoes
         Controlador.Download_XML_Envio = String.Empty
         Controlador.Download_XML_Retorno = String.Empty
 
+        ' The note is asked of the SEFAZ; its answer (or why it failed) is told.
+        Baixar_NFe()
+
+    End Sub
+
+    Private Async Sub Baixar_NFe()
+        Dim Mensagem = Await Controlador.Download_NFe()
+        If Not String.IsNullOrEmpty(Mensagem) Then Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Atenção", Mensagem, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, B_Download_NFe)
+        Buscar_Registros()
     End Sub
 
     Private Sub B_Enviar_Manifestacao_Click(sender As Object, e As RoutedEventArgs) Handles B_Enviar_Manifestacao.Click

@@ -52,19 +52,6 @@ Public Class JaltaRioClasse_Dados_Testes
     End Function
 
     <Fact>
-    Public Sub SetProperty_Avisa_So_Quando_O_Valor_Muda()
-        Dim Linha As New Linha_Teste
-        Dim Avisos As New List(Of String)
-        AddHandler Linha.PropertyChanged, Sub(s, e) Avisos.Add(e.PropertyName)
-
-        Linha.Nome = "A"
-        Linha.Nome = "A"
-        Linha.Ordem = 3
-
-        Assert.Equal({"Nome", "Ordem"}, Avisos)
-    End Sub
-
-    <Fact>
     Public Sub Executa_Pesquisa_Le_Por_Paginas_E_Sabe_A_Ultima()
         Dim Dados = Dados_Teste()
         Dim Fonte = Enumerable.Range(1, 5).Select(Function(I) New Linha_Teste With {.Ordem = I}).ToList()

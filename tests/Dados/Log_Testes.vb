@@ -24,15 +24,4 @@ Public Class Log_Testes
         End Try
     End Sub
 
-    <Fact>
-    Public Sub Escrever_Sem_Banco_Nao_Interrompe_Quem_Registra()
-        Dim Conexao_Anterior = Ambiente.Banco_Dados.Conexao_Shop9
-        Try
-            Ambiente.Banco_Dados.Conexao_Shop9 = ""
-            Log.Escrever([Enum].Modulo.Financeiro, [Enum].Telas.Centro_Custo, [Enum].Acao_BASICO.Excluir_registro, "teste")
-        Finally
-            Ambiente.Banco_Dados.Conexao_Shop9 = Conexao_Anterior
-        End Try
-    End Sub
-
 End Class

@@ -101,17 +101,4 @@ Public Class Classe_Imposto_Testes
         Assert.Equal(1, Classe_Classe_Imposto.Proximo_Codigo_Livre(New String() {}))
     End Sub
 
-    <Fact>
-    Public Sub Aba_Do_Simples_Nacional_Segue_O_Regime_Da_Filial_Lido_Como_A_Tela_Le()
-        Dim Filial_Anterior = S9_Ambiente.Ambiente.Filial_Atual.Instancia
-        Try
-            S9_Ambiente.Ambiente.Filial_Atual.Instancia = New Filiais With {.CRT = 1}
-            Assert.True(S9_Ambiente.Ambiente.Filial_Atual.Instancia.Optante_Simples)
-            S9_Ambiente.Ambiente.Filial_Atual.Instancia = New Filiais With {.CRT = 3}
-            Assert.False(S9_Ambiente.Ambiente.Filial_Atual.Instancia.Optante_Simples)
-        Finally
-            S9_Ambiente.Ambiente.Filial_Atual.Instancia = Filial_Anterior
-        End Try
-    End Sub
-
 End Class

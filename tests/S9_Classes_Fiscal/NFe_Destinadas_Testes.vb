@@ -1,29 +1,23 @@
-Imports S9_Ambiente
+Imports System.Xml.Linq
 Imports S9_Classe_Dados
 Imports S9_Classes
 Imports Xunit
 
 Public Class NFe_Destinadas_Testes
 
+    ''' <summary>A note received is listed with its number, series and state from its key and its issuer from the summary.</summary>
     <Fact>
-    Public Sub Consulta_E_Download_Sem_Comunicacao_Deixam_As_Notas_Como_Estao()
-        Dim Anterior = Ambiente.Filial_Atual.Instancia
-        Try
-            Ambiente.Filial_Atual.Instancia = New Filiais With {.UF = "SP", .CNPJ = "12.345.678/0001-95"}
-            Dim Controlador As New Classe_NFe_Destinadas_Notas
-            Dim Nota As New NFe_Destinadas_Notas With {.Ordem = 1, .Chave_NFe = "35240312345678000195550010000012341876543210"}
-            Controlador.Inicia_Lista_Nao_Editavel({Nota})
+    Public Sub Nota_Recebida_Leva_Numero_Serie_Estado_E_Emitente()
+        Dim Nota As New NFe_Destinadas_Notas With {.Chave_NFe = "35240312345678000195550010000012341876543210"}
+        Dim Resumo = XDocument.Parse("<resNFe xmlns=""http://www.portalfiscal.inf.br/nfe""><chNFe>" & Nota.Chave_NFe & "</chNFe><CNPJ>12345678000195</CNPJ>" &
+                                     "<xNome>FORNECEDOR</xNome><dhEmi>2024-03-05T10:00:00-03:00</dhEmi><tpNF>1</tpNF><vNF>150.25</vNF><cSitNFe>1</cSitNFe></resNFe>")
 
-            Assert.Contains("SEFAZ", Controlador.Consultar_Sefaz().Result)
-            Assert.Same(Nota, Assert.Single(Controlador.Lista.Cast(Of NFe_Destinadas_Notas)()))
+        Classe_NFe_Destinadas_Notas.Preencher_Emitente(Nota, Resumo)
 
-            Controlador.Linha = Nota
-            Assert.Equal(Controlador.Download_NFe().Result, Controlador.Informacoes_Download)
-            Assert.Contains("<chNFe>" & Nota.Chave_NFe & "</chNFe>", Controlador.Download_XML_Envio)
-            Assert.True(String.IsNullOrEmpty(Nota.NFe_Zip))
-        Finally
-            Ambiente.Filial_Atual.Instancia = Anterior
-        End Try
+        Assert.Equal({"1234", "1", "SP", "S"}, {Nota.Numero, Nota.Serie, Nota.Abreviacao_Estado_Terceiro, Nota.Abreviacao_Tipo_NFe})
+        Assert.Equal({"12345678000195", "FORNECEDOR"}, {Nota.ID_Terceiro, Nota.Nome_Terceiro})
+        Assert.Equal(150.25D, Nota.Valor_Final)
+        Assert.Equal(#2024-03-05#, Nota.Data_Emissao_ISTR.Value.Date)
     End Sub
 
 End Class

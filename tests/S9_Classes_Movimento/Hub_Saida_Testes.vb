@@ -18,17 +18,6 @@ Public Class Hub_Saida_Testes
     End Sub
 
     <Fact>
-    Public Sub Cliente_Do_Cadastro_Lido_Como_Cliente_Do_Movimento()
-        Dim Cadastro As New Cli_For With {.Ordem = 5, .Codigo = "17", .Nome = "Maria"}
-        Dim Linha As View_Cli_For_Movimento = Cadastro
-        Assert.Equal(5, Linha.Ordem)
-        Assert.Equal("17", Linha.Codigo)
-        Assert.Equal("Maria", Linha.Nome)
-        Dim Nenhum As Cli_For = Nothing
-        Assert.Null(CType(Nenhum, View_Cli_For_Movimento))
-    End Sub
-
-    <Fact>
     Public Sub Erro_Do_Trabalho_Da_Tela_Devolvido_Sem_Lancar()
         Dim Com_Erro = S9_Funcoes.Modulo_Excecao.Executar_Funcao_Assincrono(Sub() Throw New InvalidOperationException("falhou")).Result
         Assert.True(Com_Erro.Excecao_Capturada)

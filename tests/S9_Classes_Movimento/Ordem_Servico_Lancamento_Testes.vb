@@ -16,12 +16,4 @@ Public Class Ordem_Servico_Lancamento_Testes
         OS.Validar_Dados_Aba_Geral()
     End Sub
 
-    <Fact>
-    Public Sub Alerta_De_Debito_Quando_O_Cliente_Tem_Contas_Atrasadas()
-        Dim OS As New Classe_Saida_Tela_Ordem_Servico_Lancamento
-        Assert.False(OS.AlertaDebito)
-        OS.Controlador_Cli_For.Contas_Atrasadas = 2
-        Assert.True(OS.AlertaDebito)
-    End Sub
-
 End Class

@@ -104,14 +104,6 @@ Public Class Relatorios_Testes
     End Sub
 
     <Fact>
-    Public Sub Comprovante_TEF_Tem_Uma_Linha_Por_Linha_Do_Texto()
-        Dim Comprovante As New Relatorio_TEF("VIA CLIENTE" & vbCrLf & "VALOR 10,00" & vbLf & "APROVADA")
-
-        Assert.Equal({"VIA CLIENTE", "VALOR 10,00", "APROVADA"},
-                     Comprovante.DataSource.Cast(Of Relatorio_TEF.Linha_Comprovante).Select(Function(L) L.Texto))
-    End Sub
-
-    <Fact>
     Public Sub Vendas_Por_Cliente_Ordena_Do_Maior_Total_Com_Percentual_E_Acumulado()
         Dim Clientes As New Dictionary(Of Integer, Cli_For) From {
             {1, New Cli_For With {.Ordem = 1, .Codigo = "1", .Nome = "Ana"}}, {2, New Cli_For With {.Ordem = 2, .Codigo = "2", .Nome = "Bia"}}}

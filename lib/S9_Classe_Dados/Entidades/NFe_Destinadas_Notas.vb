@@ -1,3 +1,4 @@
+Imports System.ComponentModel.DataAnnotations.Schema
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
@@ -64,6 +65,29 @@ Public Class NFe_Destinadas_Notas
         Set(value As Boolean)
             SetProperty(_Tem_NFe, value)
         End Set
+    End Property
+
+    ''' <summary>The note's number, series and kind, its issuer (CNPJ / CPF, name, state), value and issue, as the summary received keeps them.</summary>
+    Public Property Numero As String
+    Public Property Serie As String
+    Public Property Abreviacao_Tipo_NFe As String
+    Public Property ID_Terceiro As String
+    Public Property Nome_Terceiro As String
+    Public Property Abreviacao_Estado_Terceiro As String
+    Public Property Valor_Final As Decimal
+    Public Property Data_Emissao_ISTR As Date?
+
+    ''' <summary>The note's situation at the SEFAZ as a text (1 authorised, 2 denied, 3 cancelled).</summary>
+    <NotMapped>
+    Public ReadOnly Property Descricao_Situacao_NFe As String
+        Get
+            Select Case Codigo_Situacao_NFe
+                Case "1" : Return "Autorizada"
+                Case "2" : Return "Denegada"
+                Case "3" : Return "Cancelada"
+                Case Else : Return If(Codigo_Situacao_NFe, "")
+            End Select
+        End Get
     End Property
 
 End Class

@@ -13,7 +13,7 @@ Public Class Classe_Info_Prod
     Public Property Emprestados As List(Of Linha_Info_Prod)
 
     Public Sub New(Ordem_Prod_Serv As Integer, Ordem_Tamanho As Integer, Ordem_Cor As Integer, Ordem_Edicao As Long)
-        Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+        Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Linhas = Ler_Linhas(Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking(), Contexto.Set(Of Movimento)().AsNoTracking(),
                                     Contexto.Set(Of View_Movimento_Pesquisa)().AsNoTracking(), Contexto.Set(Of Operacoes)().AsNoTracking(),
                                     Contexto.Set(Of Cli_For_Movimento)().AsNoTracking(), Ordem_Prod_Serv, Ordem_Tamanho, Ordem_Cor, CInt(Ordem_Edicao))

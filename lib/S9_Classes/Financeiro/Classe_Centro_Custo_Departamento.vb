@@ -29,7 +29,7 @@ Public Class Classe_Centro_Custo_Departamento
         Next
     End Sub
 
-    Public ReadOnly Property Detalhe_Departamento As New Detalhes_Sub_Tabela(Of Departamentos, View_Centro_Custo_Departamento)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+    Public ReadOnly Property Detalhe_Departamento As New Detalhes_Sub_Tabela(Of Departamentos, View_Centro_Custo_Departamento)(Conexao, "Codigo", "Nome", "Ordem")
 
     ''' <summary>A new share of the cost centre Ordem_Centro_Custo, with no department chosen.</summary>
     Public Overloads Sub Nova_Linha(Ordem_Centro_Custo As Integer)

@@ -95,7 +95,7 @@ Public Class Classe_Financeiro_Visualizar_TreeView
     End Function
 
     Private Shared Function Conectar() As S9DbContext
-        Return S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+        Return S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
     End Function
 
 End Class

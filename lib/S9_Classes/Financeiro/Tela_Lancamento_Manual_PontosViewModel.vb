@@ -64,7 +64,7 @@ Namespace ViewModel.Tela_Lancamento_Manual_Pontos
             Try
                 Dim Configuracoes As New Classe_Configuracoes_Fidelidade
                 Configuracoes.Pesquisar(NameOf(Configuracoes.Validade_Pontos))
-                Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+                Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
                     Saldo_Cliente = Classe_Financeiro_Pontos_Lancamento.Saldo(Contexto.Set(Of Fidelidade_Pontos)().AsNoTracking().Where(Function(L) L.Ordem_Cli_For = Cli_For).ToList(),
                                                                              Configuracoes.Validade_Pontos, Date.Today)
                 End Using

@@ -1,5 +1,7 @@
 Imports System.IO
 Imports System.IO.Compression
+Imports System.Linq.Expressions
+Imports System.Windows.Controls
 Imports System.Xml.Linq
 Imports S9_Ambiente
 Imports S9_Classe_Dados
@@ -87,6 +89,7 @@ Public Class Classe_NFe_Destinadas_Notas
                     Nota = New NFe_Destinadas_Notas With {.Chave_NFe = Chave, .Codigo_Situacao_Manifestacao = "0"}
                     Contexto.Set(Of NFe_Destinadas_Notas)().Add(Nota)
                 End If
+                Preencher_Emitente(Nota, XML)
                 If CStr(Documento.Attribute("schema")).StartsWith("procNFe") Then
                     Nota.NFe_Zip = Documento.Value
                     Nota.Tem_NFe = True
@@ -98,6 +101,29 @@ Public Class Classe_NFe_Destinadas_Notas
         End Using
         Return ""
     End Function
+
+    ''' <summary>
+    ''' The note's number, series and state (of its key), kind, issuer, value and issue (of the summary, resNFe, or the
+    ''' whole note) as the lists show them.
+    ''' </summary>
+    Public Shared Sub Preencher_Emitente(Nota As NFe_Destinadas_Notas, XML As XDocument)
+        Dim N As XNamespace = Classe_Movimento_NFe.Namespace_NFe
+        Dim Valor = Function(Nome As String) XML.Descendants(N + Nome).Select(Function(E) E.Value).FirstOrDefault()
+        Dim Chave = If(Nota.Chave_NFe, "")
+        If Chave.Length = 44 Then
+            Nota.Serie = CInt(Chave.Substring(22, 3)).ToString()
+            Nota.Numero = CInt(Chave.Substring(25, 9)).ToString()
+            Nota.Abreviacao_Estado_Terceiro = {"RO", "AC", "AM", "RR", "PA", "AP", "TO", "MA", "PI", "CE", "RN", "PB", "PE", "AL", "SE", "BA", "MG", "ES", "RJ", "SP",
+                                               "PR", "SC", "RS", "MS", "MT", "GO", "DF"}.FirstOrDefault(Function(UF) Classe_Movimento_NFe.Codigo_UF(UF).ToString() = Chave.Substring(0, 2))
+        End If
+        Nota.ID_Terceiro = If(Valor("CNPJ"), Valor("CPF"))
+        Nota.Nome_Terceiro = Valor("xNome")
+        Nota.Abreviacao_Tipo_NFe = If(Valor("tpNF") = "0", "E", If(Valor("tpNF") = "1", "S", ""))
+        Dim Total As Decimal
+        If Decimal.TryParse(Valor("vNF"), Globalization.NumberStyles.Number, Globalization.CultureInfo.InvariantCulture, Total) Then Nota.Valor_Final = Total
+        Dim Emissao As DateTimeOffset
+        If DateTimeOffset.TryParse(Valor("dhEmi"), Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, Emissao) Then Nota.Data_Emissao_ISTR = Emissao.DateTime
+    End Sub
 
     Private Shared Function Descompactar(Base64 As String) As String
         Using Entrada As New GZipStream(New MemoryStream(Convert.FromBase64String(Base64)), CompressionMode.Decompress),
@@ -125,6 +151,42 @@ Public Class Classe_NFe_Destinadas_Notas
         Dim Achou = Await Task.Run(Function() Acha1(Ordem, Nothing, True))
         Return If(Achou, "", "NF-e não encontrada.")
     End Function
+
+    ''' <summary>
+    ''' Lists the notes kept that meet the header criteria (Cabecalho: period, situation) and the item criteria (Itens),
+    ''' newest first or by the member Ordenacao when given.
+    ''' </summary>
+    Public Sub Buscar_Dados_Consulta_SQL(Cabecalho As Expression(Of Func(Of NFe_Destinadas_Notas, Boolean)), Ordenacao As String,
+                                         Itens As Expression(Of Func(Of NFe_Destinadas_Notas, Boolean)))
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Notas = Consulta_Criterios(Contexto, Cabecalho, Itens).OrderByDescending(Function(D) D.Ordem).ToList()
+            If Not String.IsNullOrEmpty(Ordenacao) Then Notas = Notas.OrderBy(Function(D) GetType(NFe_Destinadas_Notas).GetProperty(Ordenacao).GetValue(D)).ToList()
+            Inicia_Lista_Nao_Editavel(Notas)
+        End Using
+    End Sub
+
+    ''' <summary>Reads the note Ordem as the current one, when it meets the criteria of the list.</summary>
+    Public Sub Localizar_Dado_SQL(Ordem As Integer, Cabecalho As Expression(Of Func(Of NFe_Destinadas_Notas, Boolean)), Ordenacao As String,
+                                  Itens As Expression(Of Func(Of NFe_Destinadas_Notas, Boolean)))
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            If Not Consulta_Criterios(Contexto, Cabecalho, Itens).Any(Function(D) D.Ordem = Ordem) Then Exit Sub
+        End Using
+        Acha1(Ordem, Nothing, True)
+    End Sub
+
+    Private Shared Function Consulta_Criterios(Contexto As S9DbContext, Cabecalho As Expression(Of Func(Of NFe_Destinadas_Notas, Boolean)),
+                                               Itens As Expression(Of Func(Of NFe_Destinadas_Notas, Boolean))) As IQueryable(Of NFe_Destinadas_Notas)
+        Dim Consulta = Contexto.Set(Of NFe_Destinadas_Notas)().AsNoTracking().AsQueryable()
+        If Cabecalho IsNot Nothing Then Consulta = Consulta.Where(Cabecalho)
+        If Itens IsNot Nothing Then Consulta = Consulta.Where(Itens)
+        Return Consulta
+    End Function
+
+    ''' <summary>Writes the note's XML (Exportar_XML_NFe) and tells the result on the screen, the focus back on Foco.</summary>
+    Public Async Sub Exportar_XML_NFe(Tela_Raiz As Grid, Tela_Em_Si As Grid, Foco As Control, Item As NFe_Destinadas_Notas)
+        Dim Mensagem = Await Exportar_XML_NFe(Item)
+        S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", Mensagem, Nothing, Nothing, False, "", S9_Funcoes.Tamanhos_Dialogo_Modal.Medio, Nothing, Foco)
+    End Sub
 
     ''' <summary>Writes the XML of a downloaded note to the user's documents folder, named by its key.</summary>
     Public Async Function Exportar_XML_NFe(Item As NFe_Destinadas_Notas) As Task(Of String)

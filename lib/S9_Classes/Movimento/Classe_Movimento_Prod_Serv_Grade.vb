@@ -10,7 +10,7 @@ Public Class Classe_Movimento_Prod_Serv_Grade
     Inherits S9Classe_Dados(Of Prod_Serv_Grade)
 
     Public Sub New()
-        MyBase.New(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+        MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
     End Sub
 
     Public Property Ordem_Prod_Serv As Integer
