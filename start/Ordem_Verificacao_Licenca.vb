@@ -13,11 +13,12 @@ Public Class Ordem_Verificacao_Licenca
     ''' <summary>
     ''' The checks in their order over the licence data of Controlador, each opening its screen when not met: the serial
     ''' number's (Informar_Serie), the release code's (Informar_Liberacao), the expiry warning (Avisar_Expirar, with the
-    ''' days left), the per-branch release (Liberar_Filiais: whether every branch is released) and the active users
-    ''' (Usuarios_Ativos). False: the program may not go on.
+    ''' days left), the per-branch release (Liberar_Filiais: whether every branch is released) and the active users of
+    ''' the program's sessions (Usuarios, shown by Usuarios_Ativos). False: the program may not go on.
     ''' </summary>
     Public Shared Function Verificar(Controlador As Classe_Geral, Fiscal As Boolean, Informar_Serie As Action, Informar_Liberacao As Action,
-                                     Avisar_Expirar As Action(Of Integer), Liberar_Filiais As Func(Of Boolean), Usuarios_Ativos As Action) As Boolean
+                                     Avisar_Expirar As Action(Of Integer), Liberar_Filiais As Func(Of Boolean), Usuarios As Classe_Usuarios_Ativos,
+                                     Usuarios_Ativos As Action) As Boolean
         ' 1. Serial number: the screen saves it (or cancels, and the program closes).
         If Not Controlador.Numero_Serie_Valido Then
             Informar_Serie()
@@ -42,7 +43,6 @@ Public Class Ordem_Verificacao_Licenca
 
         ' 5. Active users: with the licence's users all connected elsewhere, the list of them is shown (where they can
         ' be disconnected); still full after it, the program closes. Then this computer's session is written.
-        Dim Usuarios As New Classe_Usuarios_Ativos(Classe_Usuarios_Ativos.Tipos_Sistema.Shop9)
         If Controlador.Linha.Usuarios > 0 AndAlso Usuarios.Qtde_Outros_Usuarios() >= Controlador.Linha.Usuarios Then
             Usuarios_Ativos()
             If Usuarios.Qtde_Outros_Usuarios() >= Controlador.Linha.Usuarios Then Return False

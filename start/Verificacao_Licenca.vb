@@ -31,6 +31,7 @@ Public Class Verificacao_Licenca
                 Aviso.ShowDialog()
             End Sub,
             Function() Classe_Liberacao_Sistema_Por_Filial.Validar_Liberacao_Por_Filial(Menu, Menu.Escritorio),
+            New Classe_Usuarios_Ativos(Classe_Usuarios_Ativos.Tipos_Sistema.Shop9),
             Sub()
                 Dim Tela_Usuarios As New Tela_Usuarios_Ativos
                 Tela_Usuarios.Configurar(Menu, Menu.Escritorio, "Usuários Ativos", True)

@@ -24,6 +24,7 @@ Public Class Licenca_Testes
                 Abertas.Add("Filiais")
                 Return True
             End Function,
+            New Classe_Usuarios_Ativos(Classe_Usuarios_Ativos.Tipos_Sistema.Retaguarda),
             Sub() Abertas.Add("Usuários"))
 
         Assert.False(Liberado)
