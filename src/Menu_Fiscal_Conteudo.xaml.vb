@@ -51,6 +51,13 @@ Partial Public Class Menu_Fiscal_Conteudo
                 ' and not as an instance.
                 Menu_Fiscal_Exibir_Tela_Com_ECF(Function() New UC_Fiscal_Rel_LMF(_Tela_Pai.Tela_Raiz, _Tela_Pai.Tela_Em_Si), Enumerador.Estados.EMITINDO_RZ)
 
+            Case Menu_Fiscal_Espelho_MFD
+                Menu_Fiscal_Exibir_Tela_Com_ECF(Function() New UC_Fiscal_Rel_Espelho_MFD(_Tela_Pai.Tela_Raiz, _Tela_Pai.Tela_Em_Si), Enumerador.Estados.EMITINDO_RZ)
+
+            Case Menu_Fiscal_Registros_PAF_ECF
+                ' From the fiscal menu the registers are of this computer's printer, so its selector is hidden.
+                Menu_Fiscal_Exibir_Tela_Com_ECF(Function() New UC_Fiscal_Registros_PAF(True), Enumerador.Estados.EMITINDO_RZ)
+
             Case Menu_Fiscal_Arq_MF
                 Menu_Fiscal_Exibir_Tela_Com_ECF(Function() New UC_Fiscal_Rel_Arq_MF(New UC_Fiscal_Rel_Arq_MF.Tipo_Geracao With {.Titulo = "Arquivo MF",
                                                                                                                                .Borda_Externa = Ambiente.Estilo_Borda_Fundo_Modulos.Superior_Direita_Esquerda,

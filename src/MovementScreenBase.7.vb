@@ -198,6 +198,8 @@ Partial Public MustInherit Class MovementScreenBase
             Select Case _Modelo
                 Case "55"
                     Abre_Popoup_NFe(_Documento)
+                Case "59"
+                    Abre_Popup_CFe_SAT(_Documento)
                 Case "65"
                     Abre_Popoup_NFce(_Documento)
                 Case "2D"
@@ -215,6 +217,15 @@ Partial Public MustInherit Class MovementScreenBase
     Private _popupCf As UC_Movimento_Popup_CF
     Private _popupNm2 As UC_Movimento_Popup_NM2
     Private _popupOthers As UC_Movimento_Popup_Outros
+    Private _popupCFeSAT As UC_Movimento_Popup_CFe_SAT
+
+    ''' <summary>The CF-e (model 59) of the SAT: the popup shows the document it is given as its data.</summary>
+    Private Sub Abre_Popup_CFe_SAT(Documento_Fiscal As Movimento_Documentos_Fiscais)
+        If _popupCFeSAT Is Nothing OrElse _popupCFeSAT.Situacao = JaltaRioPopup_Situacao.Fechado Then
+            _popupCFeSAT = New UC_Movimento_Popup_CFe_SAT With {.DataContext = Documento_Fiscal}
+            _popupCFeSAT.Mostrar(Me, Listbox_Documentos_Fiscais, Nothing)
+        End If
+    End Sub
     Private Sub Abre_Popoup_NFe(Documento_Fiscal As Movimento_Documentos_Fiscais)
         ' Only one popup per kind can be open. Clicking another document of that kind while one is
         ' open does nothing.

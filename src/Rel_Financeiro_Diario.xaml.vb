@@ -45,6 +45,15 @@ Public Class Rel_Financeiro_Diario
         Busca_Filial.Focus()
     End Sub
 
+    Private _Ajuda_Tipo_Relatorio As Ajuda_Tipo_Relatorio_Diario
+    Private Sub B_Ajuda_Tipo_Relatorio_MouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles B_Ajuda_Tipo_Relatorio.MouseUp
+        ' The help of the report kind field; a new popup opens only when none exists or the last one was closed.
+        If _Ajuda_Tipo_Relatorio Is Nothing OrElse _Ajuda_Tipo_Relatorio.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechado Then
+            _Ajuda_Tipo_Relatorio = New Ajuda_Tipo_Relatorio_Diario
+            _Ajuda_Tipo_Relatorio.Mostrar(Me, B_Ajuda_Tipo_Relatorio, Nothing)
+        End If
+    End Sub
+
     Private Sub B_Ajuda_Relatorio_Financeiro_Diario_MouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles B_Ajuda_Relatorio_Financeiro_Diario.MouseUp
         ' The static reference keeps one help popup per screen, and a new one opens only when none
         ' exists or the last one was closed, so repeated clicks never stack popups.

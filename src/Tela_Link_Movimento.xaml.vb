@@ -492,6 +492,7 @@ Public Class Tela_Link_Movimento
     Dim _Popup_Outros As UC_Movimento_Popup_Outros
     Dim _Popup_NFCe As UC_Movimento_Popup_NFCe
     Dim _Popup_CF As UC_Movimento_Popup_CF
+    Dim _Popup_CFe_SAT As UC_Movimento_Popup_CFe_SAT
 
     Private Sub Listbox_Documentos_Fiscais_Selecionou_Modelo(ByVal sender As Object, ByVal e As RoutedEventArgs)
 
@@ -517,6 +518,10 @@ Public Class Tela_Link_Movimento
             Case "65"
 
                 Me.Abre_Popoup_NFce(_documento_fiscal)
+
+            Case "59"
+
+                Me.Abre_Popup_CFe_SAT(_documento_fiscal)
 
             Case "2D"
 
@@ -556,6 +561,19 @@ Public Class Tela_Link_Movimento
             Me._Popup_NFCe = New UC_Movimento_Popup_NFCe(Documento_Fiscal)
 
             Me._Popup_NFCe.Mostrar(Me, Me.Listbox_Documentos_Fiscais, Nothing)
+
+        End If
+
+    End Sub
+
+    ''' <summary>The CF-e (model 59) of the SAT: the popup shows the document it is given as its data.</summary>
+    Private Sub Abre_Popup_CFe_SAT(ByVal Documento_Fiscal As Movimento_Documentos_Fiscais)
+
+        If Me._Popup_CFe_SAT Is Nothing OrElse Me._Popup_CFe_SAT.Situacao = JaltaRioPopup_Situacao.Fechado Then
+
+            Me._Popup_CFe_SAT = New UC_Movimento_Popup_CFe_SAT With {.DataContext = Documento_Fiscal}
+
+            Me._Popup_CFe_SAT.Mostrar(Me, Me.Listbox_Documentos_Fiscais, Nothing)
 
         End If
 

@@ -335,6 +335,14 @@ Public Class Tela_Movimento_Prod_Serv_Fracionamento : Inherits JaltaRioControls.
                     Modulo_Animacoes.Exibir_Tela(Tela_Configurar_Tela, Tela_Raiz, Tela_em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
 
                 End If
+            Case "MENU_OPERACOES_PADROES"
+                ' The exit and entry operations the fractioning's movements take, under the same permission.
+                If Not _Permite_Abrir_Configuracao Then
+                    Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "O funcionário '" & CType(Ambiente.Usuario_Atual.Instancia, S9_Classe_Dados.Funcionarios).Apelido & "' não tem permissão para abrir a tela de configurações.", _
+                                  Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Button_Limpar, Nothing, "", TextAlignment.Center, False, True, False)
+                Else
+                    Modulo_Animacoes.Exibir_Tela(New UC_Movimento_Prod_Serv_Fracionamento_Configuracoes, Tela_Raiz, Tela_em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
+                End If
         End Select
 
     End Sub

@@ -181,4 +181,13 @@ Public Class UC_Movimento_Pedido_Venda_Entrega
 
 #End Region
 
+    Private _Ajuda_Operacoes As Ajuda_Pedido_Venda_Entrega_Operacoes
+    Private Sub B_Ajuda_Operacoes_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Ajuda_Operacoes.MouseUp
+        ' The help of the delivery's operation; a new popup opens only when none exists or the last one was closed.
+        If _Ajuda_Operacoes Is Nothing OrElse _Ajuda_Operacoes.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechado Then
+            _Ajuda_Operacoes = New Ajuda_Pedido_Venda_Entrega_Operacoes
+            _Ajuda_Operacoes.Mostrar(Me, B_Ajuda_Operacoes, Nothing)
+        End If
+    End Sub
+
 End Class

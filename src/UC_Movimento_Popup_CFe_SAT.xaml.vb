@@ -6,7 +6,7 @@ Public Class UC_Movimento_Popup_CFe_SAT
 
 
     ''' <summary>
-    ''' This popup takes no document and sets no DataContext, so bindings use the inherited one.
+    ''' This popup takes no document: its caller gives the CF-e as its DataContext, which the fields show.
     ''' </summary>
     Public Sub New()
 

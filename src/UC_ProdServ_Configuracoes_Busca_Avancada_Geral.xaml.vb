@@ -28,6 +28,15 @@ Public Class UC_ProdServ_Configuracoes_Busca_Avancada_Geral
 
 
     Dim edm As Ajuda_Tab_Preco_Consulta1
+
+    Private _Ajuda_Modo_Automatico As Ajuda_Modo_Automatico_Consulta1
+    Private Sub B_Ajuda_Modo_Automatico_Consulta1_MouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles B_Ajuda_Modo_Automatico_Consulta1.MouseUp
+        ' A new help popup opens only when none exists or the last one was closed.
+        If _Ajuda_Modo_Automatico Is Nothing OrElse _Ajuda_Modo_Automatico.Situacao = JaltaRioPopup_Situacao.Fechado Then
+            _Ajuda_Modo_Automatico = New Ajuda_Modo_Automatico_Consulta1
+            _Ajuda_Modo_Automatico.Mostrar(Me, B_Ajuda_Modo_Automatico_Consulta1)
+        End If
+    End Sub
     Private Sub B_Ajuda_Tab_Preco_Consulta1_MouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles B_Ajuda_Tab_Preco_Consulta1.MouseUp
         ' One help popup at a time: a new one opens only when none exists or the last is closing,
         ' so repeated clicks don't stack popups.

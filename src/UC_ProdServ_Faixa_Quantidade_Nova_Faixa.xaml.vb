@@ -132,6 +132,9 @@ Public Class NewQuantityRangeControl
     Private Sub B_Voltar_Click() Handles B_Voltar.Click
         If Not Me._DirtyChecker.Confirma_Cancelar_Alteracoes(B_Gravar, "Existem alterações não gravadas. Deseja sair assim mesmo?", False) Then Return
 
+        ' Leaves the register, whose range tab shows the ranges as they were last saved.
+        Modulo_Animacoes.Ocultar_Tela(Me, 300, 0, True, Sub() _UC_Faixa_Qtde.Atualizar_Faixas(), False, Nothing)
+
     End Sub
 
     Private Sub _DirtyChecker_DirtyChanged(ByVal sender As DependencyObject, ByVal e As S9_DirtyChecker.DirtyChangedEventArgs) Handles _DirtyChecker.DirtyChanged

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' A tab of a JaltaRioSlider. Its page is UserControl (or the element written inside it, or, given by type in UserControl_Type, created the first time
-''' it is shown); its caption is Header, also settable as Titulo, Title, Caption, Text, TituloCabecalho or Cabecalho.
+''' it is shown); its caption is Header, also settable as Titulo, Title, Caption, Text, TituloCabecalho, Cabecalho or DisplayName.
 ''' </summary>
 Public Class JaltaRioSliderItem
     Inherits TabItem
@@ -330,7 +330,7 @@ Public Class JaltaRioSliderItem
         End Set
     End Property
 
-    Public Shared ReadOnly DisplayNameProperty As DependencyProperty = DependencyProperty.Register("DisplayName", GetType(String), GetType(JaltaRioSliderItem))
+    Public Shared ReadOnly DisplayNameProperty As DependencyProperty = DependencyProperty.Register("DisplayName", GetType(String), GetType(JaltaRioSliderItem), New PropertyMetadata(Nothing, AddressOf Titulo_Alterado))
     Public Property DisplayName As String
         Get
             Return CStr(GetValue(DisplayNameProperty))

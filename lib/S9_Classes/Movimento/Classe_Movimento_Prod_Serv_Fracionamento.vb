@@ -135,9 +135,10 @@ Public Class Classe_Movimento_Prod_Serv_Fracionamento
         If Filial.Ordem_Cli_For = 0 Then Throw New Exception("Esta filial não está habilitada a efetuar fracionamento de produtos. Crie um cliente para esta filial.")
 
         Dim Origem = Ordem_Produto, Destino = Produto_Fracionado_Selecionado, Quantidade = Qtd
+        Dim Operacao_Saida = Controlador_Configuracoes.OPERACAO_SAIDA_PADRAO, Operacao_Entrada = Controlador_Configuracoes.OPERACAO_ENTRADA_PADRAO
         Task.Run(Sub()
                      Try
-                         Gravar_Movimentos(Filial.Ordem, Filial.Ordem_Cli_For, Origem, Destino, Quantidade)
+                         Gravar_Movimentos(Filial.Ordem, Filial.Ordem_Cli_For, Origem, Destino, Quantidade, Operacao_Saida, Operacao_Entrada)
                      Catch ex As Exception
                          RaiseEvent Produto_Sem_Fracionamento("Não foi possível fracionar o produto: " & ex.Message)
                          Exit Sub
@@ -152,22 +153,33 @@ Public Class Classe_Movimento_Prod_Serv_Fracionamento
         Return Quantidade * Fracionado.Quantidade
     End Function
 
-    Private Sub Gravar_Movimentos(Ordem_Filial As Integer, Ordem_Cli_For As Integer, Origem As Integer, Destino As Produto_Fracionado, Quantidade As Decimal)
+    ''' <summary>The exit and the entry are made with the operations of the fractioning's settings (none: no operation).</summary>
+    Private Sub Gravar_Movimentos(Ordem_Filial As Integer, Ordem_Cli_For As Integer, Origem As Integer, Destino As Produto_Fracionado, Quantidade As Decimal, Operacao_Saida As Integer, Operacao_Entrada As Integer)
         Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Produtos = Contexto.Set(Of Prod_Serv)().AsNoTracking().Where(Function(P) P.Ordem = Origem OrElse P.Ordem = Destino.Ordem).ToList()
             Dim Produto = Produtos.First(Function(P) P.Ordem = Origem)
             Dim Fracionado = Produtos.First(Function(P) P.Ordem = Destino.Ordem)
             Dim Observacao = "Fracionamento de " & Quantidade & " " & Produto.Codigo & " - " & Produto.Nome & " em " & Fracionado.Codigo & " - " & Fracionado.Nome
-            Lancar(Contexto, Ordem_Filial, Ordem_Cli_For, Tipos_Operacao.Saida, Observacao, Produto, Quantidade)
-            Lancar(Contexto, Ordem_Filial, Ordem_Cli_For, Tipos_Operacao.Entrada, Observacao, Fracionado, Quantidade_Fracionada(Quantidade, Destino))
+            Lancar(Contexto, Ordem_Filial, Ordem_Cli_For, Tipos_Operacao.Saida, Operacao_Saida, Observacao, Produto, Quantidade)
+            Lancar(Contexto, Ordem_Filial, Ordem_Cli_For, Tipos_Operacao.Entrada, Operacao_Entrada, Observacao, Fracionado, Quantidade_Fracionada(Quantidade, Destino))
         End Using
     End Sub
 
-    Private Shared Sub Lancar(Contexto As S9DbContext, Ordem_Filial As Integer, Ordem_Cli_For As Integer, Operacao As Tipos_Operacao, Observacao As String, Produto As Prod_Serv, Quantidade As Decimal)
+    ''' <summary>
+    ''' One movement of the fractioning, effected in stock, with its item; the operation chosen (Ordem_Operacao) gives its
+    ''' kind, and its search row keeps the operation as every movement's does.
+    ''' </summary>
+    Private Shared Sub Lancar(Contexto As S9DbContext, Ordem_Filial As Integer, Ordem_Cli_For As Integer, Operacao As Tipos_Operacao, Ordem_Operacao As Integer, Observacao As String, Produto As Prod_Serv, Quantidade As Decimal)
+        Dim Dados_Operacao = Contexto.Set(Of Operacoes)().AsNoTracking().Where(Function(O) O.Ordem = Ordem_Operacao).Select(Function(O) New With {O.Ordem, O.Tipo}).FirstOrDefault()
         Dim Movimento As New Movimento With {.Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Ordem_Cli_For, .Data = Date.Today, .Efetivado_Estoque = True,
-                                             .Entrada_Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Operacao)), .Observacao = Observacao}
+                                             .Entrada_Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Operacao)), .Observacao = Observacao,
+                                             .Tipo_Operacao = Dados_Operacao?.Tipo}
         Contexto.Set(Of Movimento)().Add(Movimento)
         Contexto.SaveChanges()
+        Contexto.Set(Of View_Movimento_Pesquisa)().Add(New View_Movimento_Pesquisa With {
+            .Ordem = Movimento.Ordem, .Ordem_Movimento = Movimento.Ordem, .Data = Movimento.Data, .Ordem_Cli_For = Ordem_Cli_For, .Ordem_Filial = Ordem_Filial,
+            .Ordem_Operacao = If(Dados_Operacao Is Nothing, 0, Dados_Operacao.Ordem), .Tipo = Movimento.Tipo_Operacao, .Tipo_Operacao = Movimento.Tipo_Operacao,
+            .Entrada_Saida = Movimento.Entrada_Saida, .Estoque_Efetivado = True})
         Contexto.Set(Of View_Movimento_Prod_Serv)().Add(New View_Movimento_Prod_Serv With {
             .Ordem_Movimento = Movimento.Ordem, .Ordem_Prod_Serv = Produto.Ordem, .Codigo = Produto.Codigo, .Nome = Produto.Nome, .Tipo = Produto.Tipo,
             .Quantidade = Quantidade, .Estoque_Efetivado = Quantidade})
