@@ -48,8 +48,9 @@ Public Class UC_Documentos_Gerenciador_Filtros_Busca
     End Sub
     Private Sub B_Buscar_Documento_Click() Handles B_Buscar_Documento.Click
         Insere_Espera_Circular_Pesquisa()
-        ' The employee chosen in this panel (the register's filter) is the one whose documents are searched.
+        ' The employee and situation chosen in this panel (the register's filter) are those of the documents searched.
         _Controlador.Ordem_Funcionario = CInt(Val(If(Tela_Pai.Tela_Pai.Controlador.Controlador_Filtro.Detalhe_Funcionario.Valor_Salvar, 0)))
+        _Controlador.Somente_Vencidas = Tela_Pai.Tela_Pai.Controlador.Controlador_Filtro.Tipo_Vencidas
         _Controlador.Pesquisar()
     End Sub
 

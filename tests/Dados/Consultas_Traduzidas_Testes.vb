@@ -10,7 +10,7 @@ Imports Xunit
 Public Class Consultas_Traduzidas_Testes
 
     ''' <summary>Runs Acao as the employee 2 of the branch 3 on the server "sem_servidor"; gives the SQL it sent.</summary>
-    Private Shared Function Comandos(Acao As Action) As List(Of String)
+    Friend Shared Function Comandos(Acao As Action) As List(Of String)
         Dim Conexao = Ambiente.Banco_Dados.Conexao_Shop9, Filial = Ambiente.Filial_Atual.Instancia, Usuario = Ambiente.Usuario_Atual.Instancia
         Using Servidor As New Sem_Servidor
             Try

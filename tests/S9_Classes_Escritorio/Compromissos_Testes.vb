@@ -45,6 +45,30 @@ Public Class Compromissos_Testes
     End Sub
 
     <Fact>
+    Public Sub Compromisso_Repetido_Vem_Em_Cada_Data_Ate_A_Final_Para_Cada_Funcionario()
+        Dim Inicio = New Date(2026, 1, 31, 9, 0, 0)
+        Dim Compromisso As New View_Compromissos With {.Ordem = 40, .Ordem_Repeticao = 40, .Assunto = "Visita", .Ordem_Funcionario = 2, .Hora_Inicial = Inicio, .Hora_Final = Inicio.AddMinutes(90)}
+
+        Assert.Equal({New Date(2026, 2, 28, 9, 0, 0), New Date(2026, 3, 31, 9, 0, 0)}, Classe_Compromissos.Datas_Repeticao(Inicio, "Mensalmente", #4/29/2026#))
+        Assert.Equal(3, Classe_Compromissos.Datas_Repeticao(Inicio, "Semanalmente", #2/21/2026#).Count)
+        Dim Datas = Classe_Compromissos.Datas_Repeticao(Inicio, "Diariamente", #2/2/2026#)
+        Dim Copias = Classe_Compromissos.Copias(Compromisso, {5}, Datas)
+
+        ' The employee's on the two later days, the other employee's on all three; all of the repetition, 90 minutes long.
+        Assert.Equal({2, 2, 5, 5, 5}, Copias.Select(Function(C) C.Ordem_Funcionario))
+        Assert.Equal({#1/31/2026#, #2/1/2026#, #2/2/2026#}, Copias.Where(Function(C) C.Ordem_Funcionario = 5).Select(Function(C) C.Hora_Inicial.Value.Date))
+        Assert.All(Copias, Sub(C)
+                               Assert.Equal(40, C.Ordem_Repeticao)
+                               Assert.Equal("Visita", C.Assunto)
+                               Assert.Equal(90.0, (C.Hora_Final.Value - C.Hora_Inicial.Value).TotalMinutes)
+                           End Sub)
+
+        Assert.Equal("Intervalo da Repetição", Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco)(Sub() Classe_Compromissos.Validar_Repeticao(Compromisso, Nothing, #3/1/2026#)).Nome_Campo)
+        Assert.Equal("Data Final da Repetição", Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco)(Sub() Classe_Compromissos.Validar_Repeticao(Compromisso, "Diariamente", Nothing)).Nome_Campo)
+        Assert.Equal("Data Final da Repetição", Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Incorreto)(Sub() Classe_Compromissos.Validar_Repeticao(Compromisso, "Diariamente", Inicio)).Nome_Campo)
+    End Sub
+
+    <Fact>
     Public Sub Calendario_Divide_A_Meia_Hora_Antes_O_Compromisso_E_A_Sobra_Depois()
         Dim Item As New View_Compromissos With {.Hora_Inicial = New Date(2026, 3, 10, 9, 10, 0), .Hora_Final = New Date(2026, 3, 10, 10, 40, 0)}
         Assert.Equal({"10*", "90*", "20*"}, S9_Telas.Compromissos.Converters.Calculo_Tamanho_Calendario.Calcular_Tamanhos(Item))

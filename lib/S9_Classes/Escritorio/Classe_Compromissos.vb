@@ -55,6 +55,18 @@ Public Class Classe_Compromissos
     ''' <summary>The user's choice of whether a new appointment is repeated (the editor clears it).</summary>
     Public Property Repetir As Boolean
 
+    ''' <summary>The intervals a new appointment may be repeated at (the editor's choice).</summary>
+    Public ReadOnly Property Lista_Intervalos_Repeticao As String()
+        Get
+            Return Intervalos_Repeticao
+        End Get
+    End Property
+    Private Shared ReadOnly Intervalos_Repeticao As String() = {"Diariamente", "Semanalmente", "Quinzenalmente", "Mensalmente", "Anualmente"}
+
+    ''' <summary>How often a repeated new appointment comes back (one of Lista_Intervalos_Repeticao), and the last day it may.</summary>
+    Public Property Intervalo_Repeticao As String
+    Public Property Data_Final_Repeticao As Date?
+
     ''' <summary>The employees a new appointment is also written for (chosen on the editor).</summary>
     Public ReadOnly Property Lista_Funcionarios_Copiar As New ObservableCollection(Of FuncionariosBase)
 
@@ -152,32 +164,90 @@ Public Class Classe_Compromissos
         Linha.Hora_Inicial = Data_Selecionada.Date.AddMinutes((Agora.Hour * 60 + Agora.Minute) \ 30 * 30)
         Linha.Hora_Final = Linha.Hora_Inicial.Value.AddMinutes(30)
         Lista_Funcionarios_Copiar.Clear()
+        Repetir = False
+        Intervalo_Repeticao = Nothing
+        Data_Final_Repeticao = Nothing
     End Sub
 
     ''' <summary>
     ''' Saves the appointment (and, for a new one, a copy for each employee chosen to copy). The subject and both
-    ''' hours are required and the end must come after the start.
+    ''' hours are required and the end must come after the start. A new one with Repetir is also written on each
+    ''' later date of its repetition up to Data_Final_Repeticao (its copies too), all sharing its Ordem as Ordem_Repeticao.
     ''' </summary>
     Public Sub Gravar_Compromisso()
         Validar(Linha)
         Dim Nova = Linha.Ordem = 0
+        Dim Datas As New List(Of Date)
+        If Nova AndAlso Repetir Then
+            Validar_Repeticao(Linha, Intervalo_Repeticao, Data_Final_Repeticao)
+            Datas = Datas_Repeticao(Linha.Hora_Inicial.Value, Intervalo_Repeticao, Data_Final_Repeticao.Value)
+        End If
         If Nova Then
             Linha.Ordem_Funcionario_Cadastro = Ordem_Usuario_Atual()
             Linha.Data_Cadastro = Date.Now
         End If
         MyBase.Gravar_Linha()
-        If Nova AndAlso Lista_Funcionarios_Copiar.Count > 0 Then
-            Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID, False)
-                For Each Funcionario In Lista_Funcionarios_Copiar.Where(Function(F) F.Ordem <> Linha.Ordem_Funcionario)
-                    Contexto.Set(Of View_Compromissos)().Add(New View_Compromissos With {
-                        .Assunto = Linha.Assunto, .Descricao = Linha.Descricao, .Hora_Inicial = Linha.Hora_Inicial, .Hora_Final = Linha.Hora_Final,
-                        .Ordem_Funcionario = Funcionario.Ordem, .Ordem_Funcionario_Cadastro = Linha.Ordem_Funcionario_Cadastro, .Data_Cadastro = Linha.Data_Cadastro})
-                Next
-                Contexto.SaveChanges()
-            End Using
-            Lista_Funcionarios_Copiar.Clear()
+        If Not Nova Then Exit Sub
+        If Datas.Count > 0 Then
+            Linha.Ordem_Repeticao = Linha.Ordem
+            MyBase.Gravar_Linha()
+        End If
+        Dim Funcionarios = Lista_Funcionarios_Copiar.Where(Function(F) F.Ordem <> Linha.Ordem_Funcionario).Select(Function(F) F.Ordem).ToList()
+        If Funcionarios.Count = 0 AndAlso Datas.Count = 0 Then Exit Sub
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID, False)
+            Contexto.Set(Of View_Compromissos)().AddRange(Copias(Linha, Funcionarios, Datas))
+            Contexto.SaveChanges()
+        End Using
+        Lista_Funcionarios_Copiar.Clear()
+    End Sub
+
+    ''' <summary>
+    ''' The appointments written with a new one: itself starting at each of Datas (its length kept), and for each of
+    ''' Funcionarios a copy of it and of those.
+    ''' </summary>
+    Public Shared Function Copias(Compromisso As View_Compromissos, Funcionarios As IEnumerable(Of Integer), Datas As IEnumerable(Of Date)) As List(Of View_Compromissos)
+        Dim Inicio = Compromisso.Hora_Inicial.Value
+        Dim Duracao = Compromisso.Hora_Final.Value - Inicio
+        Dim Lista As New List(Of View_Compromissos)
+        For Each Funcionario In {Compromisso.Ordem_Funcionario}.Concat(Funcionarios)
+            For Each Comeco In {Inicio}.Concat(Datas)
+                If Funcionario = Compromisso.Ordem_Funcionario AndAlso Comeco = Inicio Then Continue For
+                Lista.Add(New View_Compromissos With {
+                    .Assunto = Compromisso.Assunto, .Descricao = Compromisso.Descricao, .Hora_Inicial = Comeco, .Hora_Final = Comeco + Duracao,
+                    .Ordem_Funcionario = Funcionario, .Ordem_Repeticao = Compromisso.Ordem_Repeticao,
+                    .Ordem_Funcionario_Cadastro = Compromisso.Ordem_Funcionario_Cadastro, .Data_Cadastro = Compromisso.Data_Cadastro})
+            Next
+        Next
+        Return Lista
+    End Function
+
+    ''' <summary>A repetition needs its interval and a last day after the appointment's.</summary>
+    Public Shared Sub Validar_Repeticao(Compromisso As View_Compromissos, Intervalo As String, Data_Final As Date?)
+        If Not Intervalos_Repeticao.Contains(Intervalo) Then Throw New Campo_Obrigatorio_Branco("Intervalo da Repetição")
+        If Not Data_Final.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Final da Repetição")
+        If Data_Final.Value.Date <= Compromisso.Hora_Inicial.Value.Date Then
+            Throw New Campo_Incorreto("Data Final da Repetição", "A data final da repetição deve ser posterior à data do compromisso.")
         End If
     End Sub
+
+    ''' <summary>The later starts of an appointment repeated from Inicio at Intervalo, up to the day Data_Final.</summary>
+    Public Shared Function Datas_Repeticao(Inicio As Date, Intervalo As String, Data_Final As Date) As List(Of Date)
+        Dim Datas As New List(Of Date)
+        Dim Vez = 1
+        Do
+            Dim Proxima As Date
+            Select Case Intervalo
+                Case "Diariamente" : Proxima = Inicio.AddDays(Vez)
+                Case "Semanalmente" : Proxima = Inicio.AddDays(7 * Vez)
+                Case "Quinzenalmente" : Proxima = Inicio.AddDays(14 * Vez)
+                Case "Mensalmente" : Proxima = Inicio.AddMonths(Vez)
+                Case Else : Proxima = Inicio.AddYears(Vez)
+            End Select
+            If Proxima.Date > Data_Final.Date Then Return Datas
+            Datas.Add(Proxima)
+            Vez += 1
+        Loop
+    End Function
 
     ''' <summary>Saves the appointment and gives its subject, description and hours of the day to every appointment of its repetition.</summary>
     Public Sub Gravar_Grupo_Compromissos()

@@ -18,6 +18,9 @@ Public Class Classe_Documentos_Manutencao
     ''' <summary>The employee whose documents are listed (0: every employee's).</summary>
     Public Property Ordem_Funcionario As Integer
 
+    ''' <summary>Only the documents whose date to change (Data_Alterar) has passed (the search's "Vencidas").</summary>
+    Public Property Somente_Vencidas As Boolean
+
     ''' <summary>The documents found by the last search, as the grid lists them.</summary>
     Public ReadOnly Property Colecao_View_Documentos As ObservableCollection(Of View_Documentos)
         Get
@@ -49,6 +52,10 @@ Public Class Classe_Documentos_Manutencao
         Dim Funcionario = Ordem_Funcionario
         Dim Consulta = Contexto_Pesquisa.Set(Of View_Documentos)().AsQueryable()
         If Funcionario <> 0 Then Consulta = Consulta.Where(Function(D) D.Ordem_Funcionario = Funcionario)
+        If Somente_Vencidas Then
+            Dim Hoje = Date.Today
+            Consulta = Consulta.Where(Function(D) D.Data_Alterar < Hoje)
+        End If
         Return Consulta.OrderByDescending(Function(D) D.Data_Cadastro).ThenByDescending(Function(D) D.Ordem)
     End Function
 
@@ -85,7 +92,7 @@ Public Class Classe_Documentos_Manutencao
     Public Sub Alterar_Documentos_Data_Selecionada(Documentos As List(Of View_Documentos))
         If Documentos Is Nothing OrElse Documentos.Count = 0 Then Throw New Campo_Incorreto("Documentos", "Selecione ao menos um documento para alterar a data.")
         Dim Nova_Data = If(View_Documentos Is Nothing, Nothing, View_Documentos.Data_Alterar)
-        If Not Nova_Data.HasValue Then Throw New Campo_Obrigatorio_Branco("Data")
+        If Not Nova_Data.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Alterar")
         Dim Ordens = Documentos.Select(Function(D) D.Ordem).ToList()
         For Each Documento In Contexto_Linha.Set(Of View_Documentos)().Where(Function(D) Ordens.Contains(D.Ordem)).ToList()
             Documento.Data_Alterar = Nova_Data.Value
