@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Xml.Linq
 Imports S9_Ambiente
 Imports S9_Ambiente.Enumerador.Movimento
 Imports S9_Classe_Dados
@@ -7,7 +8,8 @@ Imports S9_Utilitarios_Dados
 ''' <summary>
 ''' The export of the XML of the authorised NF-e / NFC-e of a period to a folder (for the accountant): the notes of
 ''' exits or of entries within the filters (branch, customer, dates, numbers) are searched, and the XML of each one
-''' (with the cancellation event when cancelled) is written into Caminho; Terminou_Exportacao gives how many.
+''' (with the cancellation event when cancelled) is written into Caminho; Terminou_Exportacao gives how many. With
+''' "Recebidas" the notes are those received and downloaded (NFe_Destinadas_Notas).
 ''' </summary>
 Public Class Classe_Movimento_NFe_Exportar_XML
     Inherits S9Classe_Dados(Of View_Movimento_Resumo_NFe)
@@ -98,15 +100,66 @@ Public Class Classe_Movimento_NFe_Exportar_XML
         Return Consulta.OrderBy(Function(N) N.Numero)
     End Function
 
-    ''' <summary>Searches the notes of the filters and writes their XML into the folder; raises Terminou_Exportacao.</summary>
+    ''' <summary>
+    ''' Searches the notes of the filters and writes their XML into the folder; raises Terminou_Exportacao. The notes
+    ''' received (Tipo_Emissao_Nota 1) are those the received NF-e screen downloaded (NFe_Destinadas_Notas).
+    ''' </summary>
     Public Overloads Sub Executa_Pesquisa()
         If String.IsNullOrWhiteSpace(Controlador_Filtro.Caminho) OrElse Not Directory.Exists(Controlador_Filtro.Caminho) Then
             Throw New S9_Excecao.Excecoes.Validacao.Campo_Incorreto("Caminho", "Informe uma pasta existente para gravar os arquivos.")
         End If
-        Executa_Pesquisa(Monta_Query_Pro(Contexto_Lista), 1, True, True)
-        Dim Quantidade As Integer = Exportar(Lista.OfType(Of View_Movimento_Resumo_NFe)(), Controlador_Filtro.Caminho)
+        Dim Quantidade As Integer
+        If Controlador_Filtro.Tipo_Emissao_Nota = 1 Then
+            Quantidade = Exportar_Recebidas_Filtro()
+        Else
+            Executa_Pesquisa(Monta_Query_Pro(Contexto_Lista), 1, True, True)
+            Quantidade = Exportar(Lista.OfType(Of View_Movimento_Resumo_NFe)(), Controlador_Filtro.Caminho)
+        End If
         RaiseEvent Terminou_Exportacao(Quantidade)
     End Sub
+
+    ''' <summary>The downloaded received notes, the issuer (customer / supplier) and addressee (branch) of the filters.</summary>
+    Private Function Exportar_Recebidas_Filtro() As Integer
+        Dim F = Controlador_Filtro
+        Dim Cli_For As Integer = CInt(Val(If(F.Detalhe_Cli_For.Valor_Salvar, 0)))
+        Dim Filial As Integer = CInt(Val(If(F.Detalhe_Filial.Valor_Salvar, 0)))
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Emitente = Contexto.Set(Of Cli_For)().Where(Function(C) C.Ordem = Cli_For).Select(Function(C) New With {C.CNPJ, C.CPF}).FirstOrDefault()
+            Dim Destinatario = Contexto.Set(Of Filiais)().Where(Function(C) C.Ordem = Filial).Select(Function(C) C.CNPJ).FirstOrDefault()
+            Dim Notas = Contexto.Set(Of NFe_Destinadas_Notas)().AsNoTracking().Where(Function(N) N.Tem_NFe).ToList()
+            Return Exportar_Recebidas(Notas, F.Caminho, _Modelo, F, If(Emitente Is Nothing, "", If(String.IsNullOrWhiteSpace(Emitente.CNPJ), Emitente.CPF, Emitente.CNPJ)), Destinatario)
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Writes the XML of each downloaded received note ("chave-procNFe.xml", as it came) that is of the model, kind
+    ''' (the note's tpNF: 1 exit, 0 entry), issue dates and numbers of the filter, issued by Emitente and addressed to
+    ''' Destinatario (CNPJ or CPF; empty: any). Returns how many files were written.
+    ''' </summary>
+    Public Shared Function Exportar_Recebidas(Notas As IEnumerable(Of NFe_Destinadas_Notas), Pasta As String, Modelo As String, F As Filtro_Exportacao, Emitente As String, Destinatario As String) As Integer
+        Dim N As XNamespace = Classe_Movimento_NFe.Namespace_NFe
+        Dim Digitos = Function(Texto As String) New String(If(Texto, "").Where(AddressOf Char.IsDigit).ToArray())
+        Dim Quantidade As Integer = 0
+        For Each Nota In Notas.Where(Function(D) Not String.IsNullOrEmpty(D.NFe_Zip))
+            Dim Texto = Classe_NFe_Destinadas_Notas.Descompactar(Nota.NFe_Zip)
+            Dim XML = XDocument.Parse(Texto)
+            Dim Valor = Function(Pai As String, Nome As String) If(XML.Descendants(N + Pai).Elements(N + Nome).Select(Function(E) E.Value).FirstOrDefault(), "")
+            Dim Emissao As Date
+            Dim Data_Lida = Date.TryParse(Left(Valor("ide", "dhEmi") & Valor("ide", "dEmi"), 10), Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, Emissao)
+            Dim Numero = CInt(Val(Valor("ide", "nNF")))
+            If Valor("ide", "mod") <> Modelo Then Continue For
+            If Valor("ide", "tpNF") <> If(F.Tipo_Movimento = "E", "0", "1") Then Continue For
+            If F.Data_Emissao_Inicial.HasValue AndAlso (Not Data_Lida OrElse Emissao < F.Data_Emissao_Inicial.Value.Date) Then Continue For
+            If F.Data_Emissao_Final.HasValue AndAlso (Not Data_Lida OrElse Emissao > F.Data_Emissao_Final.Value.Date) Then Continue For
+            If F.Nota_Inicial > 0 AndAlso Numero < F.Nota_Inicial Then Continue For
+            If F.Nota_Final > 0 AndAlso Numero > F.Nota_Final Then Continue For
+            If Digitos(Emitente) <> "" AndAlso Digitos(Emitente) <> Valor("emit", "CNPJ") & Valor("emit", "CPF") Then Continue For
+            If Digitos(Destinatario) <> "" AndAlso Digitos(Destinatario) <> Valor("dest", "CNPJ") & Valor("dest", "CPF") Then Continue For
+            File.WriteAllText(Path.Combine(Pasta, Nota.Chave_NFe & "-procNFe.xml"), Texto, Text.Encoding.UTF8)
+            Quantidade += 1
+        Next
+        Return Quantidade
+    End Function
 
     ''' <summary>
     ''' Writes the XML of each note ("chave-procNFe.xml", the note with its protocol when it has one, and

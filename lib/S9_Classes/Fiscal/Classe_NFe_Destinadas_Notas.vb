@@ -100,7 +100,7 @@ Public Class Classe_NFe_Destinadas_Notas
         Return ""
     End Function
 
-    Private Shared Function Descompactar(Base64 As String) As String
+    Friend Shared Function Descompactar(Base64 As String) As String
         Using Entrada As New GZipStream(New MemoryStream(Convert.FromBase64String(Base64)), CompressionMode.Decompress),
               Leitor As New StreamReader(Entrada)
             Return Leitor.ReadToEnd()
