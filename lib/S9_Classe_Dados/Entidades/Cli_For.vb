@@ -637,4 +637,528 @@ Public Class Cli_For
         End Set
     End Property
 
+    ' The credit form (the register's Crédito tab): work, personal data and spouse.
+    Private _Empresa_Trabalho As String
+    Public Property Empresa_Trabalho As String
+        Get
+            Return _Empresa_Trabalho
+        End Get
+        Set(value As String)
+            SetProperty(_Empresa_Trabalho, value)
+        End Set
+    End Property
+
+    Private _Cargo As String
+    Public Property Cargo As String
+        Get
+            Return _Cargo
+        End Get
+        Set(value As String)
+            SetProperty(_Cargo, value)
+        End Set
+    End Property
+
+    Private _Telefone_Trabalho As String
+    Public Property Telefone_Trabalho As String
+        Get
+            Return _Telefone_Trabalho
+        End Get
+        Set(value As String)
+            SetProperty(_Telefone_Trabalho, value)
+        End Set
+    End Property
+
+    Private _Salario As Decimal
+    Public Property Salario As Decimal
+        Get
+            Return _Salario
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Salario, value)
+        End Set
+    End Property
+
+    Private _Data_Contratacao As Date?
+    Public Property Data_Contratacao As Date?
+        Get
+            Return _Data_Contratacao
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data_Contratacao, value)
+        End Set
+    End Property
+
+    Private _Naturalidade As String
+    Public Property Naturalidade As String
+        Get
+            Return _Naturalidade
+        End Get
+        Set(value As String)
+            SetProperty(_Naturalidade, value)
+        End Set
+    End Property
+
+    Private _Estado_Civil As String
+    Public Property Estado_Civil As String
+        Get
+            Return _Estado_Civil
+        End Get
+        Set(value As String)
+            SetProperty(_Estado_Civil, value)
+        End Set
+    End Property
+
+    Private _Data_Nascimento As Date?
+    Public Property Data_Nascimento As Date?
+        Get
+            Return _Data_Nascimento
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data_Nascimento, value)
+        End Set
+    End Property
+
+    Private _Tipo_Residencia As String
+    Public Property Tipo_Residencia As String
+        Get
+            Return _Tipo_Residencia
+        End Get
+        Set(value As String)
+            SetProperty(_Tipo_Residencia, value)
+        End Set
+    End Property
+
+    Private _Tempo_Residencia As String
+    Public Property Tempo_Residencia As String
+        Get
+            Return _Tempo_Residencia
+        End Get
+        Set(value As String)
+            SetProperty(_Tempo_Residencia, value)
+        End Set
+    End Property
+
+    Private _Sexo As String
+    Public Property Sexo As String
+        Get
+            Return _Sexo
+        End Get
+        Set(value As String)
+            SetProperty(_Sexo, value)
+        End Set
+    End Property
+
+    Private _RG_Expedido_Por As String
+    Public Property RG_Expedido_Por As String
+        Get
+            Return _RG_Expedido_Por
+        End Get
+        Set(value As String)
+            SetProperty(_RG_Expedido_Por, value)
+        End Set
+    End Property
+
+    Private _RG_Expedido_Em As Date?
+    Public Property RG_Expedido_Em As Date?
+        Get
+            Return _RG_Expedido_Em
+        End Get
+        Set(value As Date?)
+            SetProperty(_RG_Expedido_Em, value)
+        End Set
+    End Property
+
+    Private _Nome_Pai As String
+    Public Property Nome_Pai As String
+        Get
+            Return _Nome_Pai
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Pai, value)
+        End Set
+    End Property
+
+    Private _Nome_Mae As String
+    Public Property Nome_Mae As String
+        Get
+            Return _Nome_Mae
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Mae, value)
+        End Set
+    End Property
+
+    Private _Obs_Credito As String
+    Public Property Obs_Credito As String
+        Get
+            Return _Obs_Credito
+        End Get
+        Set(value As String)
+            SetProperty(_Obs_Credito, value)
+        End Set
+    End Property
+
+    Private _Conjuge As String
+    Public Property Conjuge As String
+        Get
+            Return _Conjuge
+        End Get
+        Set(value As String)
+            SetProperty(_Conjuge, value)
+        End Set
+    End Property
+
+    Private _Conjuge_Nascimento As Date?
+    Public Property Conjuge_Nascimento As Date?
+        Get
+            Return _Conjuge_Nascimento
+        End Get
+        Set(value As Date?)
+            SetProperty(_Conjuge_Nascimento, value)
+        End Set
+    End Property
+
+    Private _Conjuge_Empresa As String
+    Public Property Conjuge_Empresa As String
+        Get
+            Return _Conjuge_Empresa
+        End Get
+        Set(value As String)
+            SetProperty(_Conjuge_Empresa, value)
+        End Set
+    End Property
+
+    Private _Conjuge_Salario As Decimal
+    Public Property Conjuge_Salario As Decimal
+        Get
+            Return _Conjuge_Salario
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Conjuge_Salario, value)
+        End Set
+    End Property
+
+    Private _Conjuge_Contratacao As Date?
+    Public Property Conjuge_Contratacao As Date?
+        Get
+            Return _Conjuge_Contratacao
+        End Get
+        Set(value As Date?)
+            SetProperty(_Conjuge_Contratacao, value)
+        End Set
+    End Property
+
+    Private _Conjuge_Cargo As String
+    Public Property Conjuge_Cargo As String
+        Get
+            Return _Conjuge_Cargo
+        End Get
+        Set(value As String)
+            SetProperty(_Conjuge_Cargo, value)
+        End Set
+    End Property
+
+    Private _Conjuge_Telefone As String
+    Public Property Conjuge_Telefone As String
+        Get
+            Return _Conjuge_Telefone
+        End Get
+        Set(value As String)
+            SetProperty(_Conjuge_Telefone, value)
+        End Set
+    End Property
+
+    Private _Conjuge_CPF As String
+    Public Property Conjuge_CPF As String
+        Get
+            Return _Conjuge_CPF
+        End Get
+        Set(value As String)
+            SetProperty(_Conjuge_CPF, value)
+        End Set
+    End Property
+
+    ' The company data (the register's Empresarial tab).
+    Private _Data_Fundacao As Date?
+    Public Property Data_Fundacao As Date?
+        Get
+            Return _Data_Fundacao
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data_Fundacao, value)
+        End Set
+    End Property
+
+    Private _Capital_Social As Decimal
+    Public Property Capital_Social As Decimal
+        Get
+            Return _Capital_Social
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Capital_Social, value)
+        End Set
+    End Property
+
+    Private _Quadro_Societario As String
+    Public Property Quadro_Societario As String
+        Get
+            Return _Quadro_Societario
+        End Get
+        Set(value As String)
+            SetProperty(_Quadro_Societario, value)
+        End Set
+    End Property
+
+    Private _Referencias_Cli_For As String
+    Public Property Referencias_Cli_For As String
+        Get
+            Return _Referencias_Cli_For
+        End Get
+        Set(value As String)
+            SetProperty(_Referencias_Cli_For, value)
+        End Set
+    End Property
+
+    Private _Consultas_Credito As String
+    Public Property Consultas_Credito As String
+        Get
+            Return _Consultas_Credito
+        End Get
+        Set(value As String)
+            SetProperty(_Consultas_Credito, value)
+        End Set
+    End Property
+
+    Private _Outras_Informacoes As String
+    Public Property Outras_Informacoes As String
+        Get
+            Return _Outras_Informacoes
+        End Get
+        Set(value As String)
+            SetProperty(_Outras_Informacoes, value)
+        End Set
+    End Property
+
+    ' The extra data (the register's Adicionais tab); Somente_Filial: the register is of its branch only.
+    Private _Somente_Filial As Boolean
+    Public Property Somente_Filial As Boolean
+        Get
+            Return _Somente_Filial
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Somente_Filial, value)
+        End Set
+    End Property
+
+    Private _Inscricao_Municipal As String
+    Public Property Inscricao_Municipal As String
+        Get
+            Return _Inscricao_Municipal
+        End Get
+        Set(value As String)
+            SetProperty(_Inscricao_Municipal, value)
+        End Set
+    End Property
+
+    Private _Contabilidade As String
+    Public Property Contabilidade As String
+        Get
+            Return _Contabilidade
+        End Get
+        Set(value As String)
+            SetProperty(_Contabilidade, value)
+        End Set
+    End Property
+
+    Private _Suframa As String
+    Public Property Suframa As String
+        Get
+            Return _Suframa
+        End Get
+        Set(value As String)
+            SetProperty(_Suframa, value)
+        End Set
+    End Property
+
+    Private _Tipo_Credito_Pis_Cofins As String
+    Public Property Tipo_Credito_Pis_Cofins As String
+        Get
+            Return _Tipo_Credito_Pis_Cofins
+        End Get
+        Set(value As String)
+            SetProperty(_Tipo_Credito_Pis_Cofins, value)
+        End Set
+    End Property
+
+    Private _NIT As String
+    Public Property NIT As String
+        Get
+            Return _NIT
+        End Get
+        Set(value As String)
+            SetProperty(_NIT, value)
+        End Set
+    End Property
+
+    Private _Home_Page As String
+    Public Property Home_Page As String
+        Get
+            Return _Home_Page
+        End Get
+        Set(value As String)
+            SetProperty(_Home_Page, value)
+        End Set
+    End Property
+
+    Private _Campo_Extra1 As String
+    Public Property Campo_Extra1 As String
+        Get
+            Return _Campo_Extra1
+        End Get
+        Set(value As String)
+            SetProperty(_Campo_Extra1, value)
+        End Set
+    End Property
+
+    Private _Campo_Extra2 As String
+    Public Property Campo_Extra2 As String
+        Get
+            Return _Campo_Extra2
+        End Get
+        Set(value As String)
+            SetProperty(_Campo_Extra2, value)
+        End Set
+    End Property
+
+    Private _Campo_Extra3 As String
+    Public Property Campo_Extra3 As String
+        Get
+            Return _Campo_Extra3
+        End Get
+        Set(value As String)
+            SetProperty(_Campo_Extra3, value)
+        End Set
+    End Property
+
+    Private _Comentarios As String
+    Public Property Comentarios As String
+        Get
+            Return _Comentarios
+        End Get
+        Set(value As String)
+            SetProperty(_Comentarios, value)
+        End Set
+    End Property
+
+    ' The sellers' data (the register's Vendedores tab): the technicians and the seller's visits.
+    Private _Ordem_Tecnico As Integer
+    Public Property Ordem_Tecnico As Integer
+        Get
+            Return _Ordem_Tecnico
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Tecnico, value)
+        End Set
+    End Property
+
+    Private _Ordem_Tecnico2 As Integer
+    Public Property Ordem_Tecnico2 As Integer
+        Get
+            Return _Ordem_Tecnico2
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Tecnico2, value)
+        End Set
+    End Property
+
+    Private _Tecnico_Exclusivo As Boolean
+    Public Property Tecnico_Exclusivo As Boolean
+        Get
+            Return _Tecnico_Exclusivo
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Tecnico_Exclusivo, value)
+        End Set
+    End Property
+
+    Private _Horario_Visita As TimeSpan?
+    Public Property Horario_Visita As TimeSpan?
+        Get
+            Return _Horario_Visita
+        End Get
+        Set(value As TimeSpan?)
+            SetProperty(_Horario_Visita, value)
+        End Set
+    End Property
+
+    Private _Visita_Segunda As Boolean
+    Public Property Visita_Segunda As Boolean
+        Get
+            Return _Visita_Segunda
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Visita_Segunda, value)
+        End Set
+    End Property
+
+    Private _Visita_Terca As Boolean
+    Public Property Visita_Terca As Boolean
+        Get
+            Return _Visita_Terca
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Visita_Terca, value)
+        End Set
+    End Property
+
+    Private _Visita_Quarta As Boolean
+    Public Property Visita_Quarta As Boolean
+        Get
+            Return _Visita_Quarta
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Visita_Quarta, value)
+        End Set
+    End Property
+
+    Private _Visita_Quinta As Boolean
+    Public Property Visita_Quinta As Boolean
+        Get
+            Return _Visita_Quinta
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Visita_Quinta, value)
+        End Set
+    End Property
+
+    Private _Visita_Sexta As Boolean
+    Public Property Visita_Sexta As Boolean
+        Get
+            Return _Visita_Sexta
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Visita_Sexta, value)
+        End Set
+    End Property
+
+    Private _Visita_Sabado As Boolean
+    Public Property Visita_Sabado As Boolean
+        Get
+            Return _Visita_Sabado
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Visita_Sabado, value)
+        End Set
+    End Property
+
+    Private _Visita_Domingo As Boolean
+    Public Property Visita_Domingo As Boolean
+        Get
+            Return _Visita_Domingo
+        End Get
+        Set(value As Boolean)
+            SetProperty(_Visita_Domingo, value)
+        End Set
+    End Property
+
 End Class

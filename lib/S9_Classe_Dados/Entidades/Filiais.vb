@@ -686,4 +686,25 @@ Public Class Filiais
         End Set
     End Property
 
+    ' The NFC-e token (CSC) and its identifier given by the state's tax office (the NFC-e tab).
+    Private _NFCe_Token As String
+    Public Property NFCe_Token As String
+        Get
+            Return _NFCe_Token
+        End Get
+        Set(value As String)
+            SetProperty(_NFCe_Token, value)
+        End Set
+    End Property
+
+    Private _NFCe_Id_Token As String
+    Public Property NFCe_Id_Token As String
+        Get
+            Return _NFCe_Id_Token
+        End Get
+        Set(value As String)
+            SetProperty(_NFCe_Id_Token, value)
+        End Set
+    End Property
+
 End Class

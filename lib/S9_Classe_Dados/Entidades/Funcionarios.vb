@@ -345,4 +345,125 @@ Public Class Funcionarios
     ''' </summary>
     Public ReadOnly Property Redimensionar_Telas_Shop9 As Boolean = False
 
+    ' The personal data (the register's Pessoais tab).
+    Private _Sexo As String
+    Public Property Sexo As String
+        Get
+            Return _Sexo
+        End Get
+        Set(value As String)
+            SetProperty(_Sexo, value)
+        End Set
+    End Property
+
+    Private _Estado_Civil As String
+    Public Property Estado_Civil As String
+        Get
+            Return _Estado_Civil
+        End Get
+        Set(value As String)
+            SetProperty(_Estado_Civil, value)
+        End Set
+    End Property
+
+    Private _Filhos As String
+    Public Property Filhos As String
+        Get
+            Return _Filhos
+        End Get
+        Set(value As String)
+            SetProperty(_Filhos, value)
+        End Set
+    End Property
+
+    Private _Nome_Pai As String
+    Public Property Nome_Pai As String
+        Get
+            Return _Nome_Pai
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Pai, value)
+        End Set
+    End Property
+
+    Private _Nome_Mae As String
+    Public Property Nome_Mae As String
+        Get
+            Return _Nome_Mae
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Mae, value)
+        End Set
+    End Property
+
+    Private _Nome_Conjuge As String
+    Public Property Nome_Conjuge As String
+        Get
+            Return _Nome_Conjuge
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Conjuge, value)
+        End Set
+    End Property
+
+    Private _Escolaridade As String
+    Public Property Escolaridade As String
+        Get
+            Return _Escolaridade
+        End Get
+        Set(value As String)
+            SetProperty(_Escolaridade, value)
+        End Set
+    End Property
+
+    Private _Cor As String
+    Public Property Cor As String
+        Get
+            Return _Cor
+        End Get
+        Set(value As String)
+            SetProperty(_Cor, value)
+        End Set
+    End Property
+
+    Private _Cabelos As String
+    Public Property Cabelos As String
+        Get
+            Return _Cabelos
+        End Get
+        Set(value As String)
+            SetProperty(_Cabelos, value)
+        End Set
+    End Property
+
+    Private _Olhos As String
+    Public Property Olhos As String
+        Get
+            Return _Olhos
+        End Get
+        Set(value As String)
+            SetProperty(_Olhos, value)
+        End Set
+    End Property
+
+    Private _Peso As Decimal
+    Public Property Peso As Decimal
+        Get
+            Return _Peso
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Peso, value)
+        End Set
+    End Property
+
+    Private _Altura As Decimal
+    Public Property Altura As Decimal
+        Get
+            Return _Altura
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Altura, value)
+        End Set
+    End Property
+
 End Class

@@ -141,6 +141,8 @@ Public Class Classe_Cli_For
             Linha.Ordem_Transportadora = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Transportadora)
             Linha.Ordem_Vendedor = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Vendedor1)
             Linha.Ordem_Vendedor2 = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Vendedor2)
+            Linha.Ordem_Tecnico = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Tecnico1)
+            Linha.Ordem_Tecnico2 = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Tecnico2)
             Linha.Ordem_Filial = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Filial)
         End If
         MyBase.Gravar_Linha()
@@ -493,6 +495,8 @@ Public Class Classe_Cli_For
             Classe_ProdServ.Ler_Detalhe(Detalhe_Transportadora, value.Ordem_Transportadora)
             Classe_ProdServ.Ler_Detalhe(Detalhe_Vendedor1, value.Ordem_Vendedor)
             Classe_ProdServ.Ler_Detalhe(Detalhe_Vendedor2, value.Ordem_Vendedor2)
+            Classe_ProdServ.Ler_Detalhe(Detalhe_Tecnico1, value.Ordem_Tecnico)
+            Classe_ProdServ.Ler_Detalhe(Detalhe_Tecnico2, value.Ordem_Tecnico2)
             Classe_ProdServ.Ler_Detalhe(Detalhe_Filial, value.Ordem_Filial)
         End Set
     End Property
@@ -625,7 +629,14 @@ Public Class Classe_Cli_For
         End Get
     End Property
 
-    ''' <summary>The row's technician.</summary>
+    ''' <summary>The tax regimes the row may be of (the Adicionais tab's choice of Regime_Tributario, by code).</summary>
+    Public ReadOnly Property Lista_Regime_Tributario As List(Of JaltaRio_Funcoes.Enum_Combo)
+        Get
+            Return JaltaRio_Funcoes.Ex_Enumeradores.Listar(Of Enumerador.Tipos_Regime_Tributario)(Nothing).Select(Function(R) New JaltaRio_Funcoes.Enum_Combo(R.Valor, CStr(R.Codigo), R.Nome, Nothing)).ToList()
+        End Get
+    End Property
+
+    ''' <summary>The row's technician (Ordem_Tecnico).</summary>
     Public ReadOnly Property Detalhe_Tecnico1 As Detalhes_Sub_Tabela(Of Funcionarios)
         Get
             If _Detalhe_Tecnico1 Is Nothing Then _Detalhe_Tecnico1 = New Detalhes_Sub_Tabela(Of Funcionarios)(Conexao, "Codigo", "Nome", "Ordem", 0, Function(F) F.Tecnico)
@@ -633,7 +644,7 @@ Public Class Classe_Cli_For
         End Get
     End Property
 
-    ''' <summary>The row's second technician.</summary>
+    ''' <summary>The row's second technician (Ordem_Tecnico2).</summary>
     Public ReadOnly Property Detalhe_Tecnico2 As Detalhes_Sub_Tabela(Of Funcionarios)
         Get
             If _Detalhe_Tecnico2 Is Nothing Then _Detalhe_Tecnico2 = New Detalhes_Sub_Tabela(Of Funcionarios)(Conexao, "Codigo", "Nome", "Ordem", 0, Function(F) F.Tecnico)
