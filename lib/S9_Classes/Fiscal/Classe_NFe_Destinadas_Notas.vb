@@ -126,7 +126,7 @@ Public Class Classe_NFe_Destinadas_Notas
         If DateTimeOffset.TryParse(Valor("dhEmi"), Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, Emissao) Then Nota.Data_Emissao_ISTR = Emissao.DateTime
     End Sub
 
-    Private Shared Function Descompactar(Base64 As String) As String
+    Friend Shared Function Descompactar(Base64 As String) As String
         Using Entrada As New GZipStream(New MemoryStream(Convert.FromBase64String(Base64)), CompressionMode.Decompress),
               Leitor As New StreamReader(Entrada)
             Return Leitor.ReadToEnd()
