@@ -65,10 +65,11 @@ Partial Public Class DockedScreen
         Cliente_Fornecedor_Codigo.Focus()
     End Sub
 
+    ''' <summary>Opens the search of the entries (CreditEntrySearchScreen, over the controller's search filter); the entries found are listed.</summary>
     Private Sub B_Buscar_Click(sender As Object, e As RoutedEventArgs) Handles B_Buscar.Click
         DataGrid_Resultados.Visibility = Visibility.Visible
         Ajuda_Resultados.Visibility = Visibility.Visible
-        Controlador.Pesquisar()
+        S9_Funcoes.Modulo_Animacoes.Exibir_Tela(New CreditEntrySearchScreen, Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
     End Sub
 
     Private Sub B_Imprimir_Click(sender As Object, e As RoutedEventArgs) Handles B_Imprimir.Click

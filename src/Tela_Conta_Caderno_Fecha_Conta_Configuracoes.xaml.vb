@@ -227,4 +227,12 @@ Public Class Tela_Conta_Caderno_Fecha_Conta_Configuracoes
 
 #End Region
 
+    Private _Ajuda_Saida_Gerada_Fechamento As Ajuda_Conta_Caderno_Saida_Gerada_Fechamento
+    Private Sub B_Ajuda_Saida_Gerada_Fechamento_MouseUp(sender As Object, e As Input.MouseButtonEventArgs) Handles B_Ajuda_Saida_Gerada_Fechamento.MouseUp
+        If _Ajuda_Saida_Gerada_Fechamento Is Nothing OrElse _Ajuda_Saida_Gerada_Fechamento.Situacao = JaltaRioPopup_Situacao.Fechado Then
+            _Ajuda_Saida_Gerada_Fechamento = New Ajuda_Conta_Caderno_Saida_Gerada_Fechamento
+            _Ajuda_Saida_Gerada_Fechamento.Mostrar(Me, B_Ajuda_Saida_Gerada_Fechamento)
+        End If
+    End Sub
+
 End Class

@@ -98,12 +98,45 @@ Partial Public Class Tela_Financeiro_Minha_Lista_Manutencao
         Disponibilidade_Botao_Cancelar = True
         Mostrar_Minha_Lista = True
         Adicionar_Botoes_Sobre_Lista()
+        Ligar_Paineis_Laterais(TryCast(UserControl_Lateral, MaintenanceSidePanel), TryCast(UserControl_Lateral_Minha_Lista, MyListMaintenanceSidePanel))
 
         _Tela_Busca = Instanciar_Tela_Busca(Me.Controlador.Controlador_Dados, Me.Tela_Raiz, Me.Tela_Em_Si)
         Configurar_Filtro(_Tela_Busca)
 
         ' The screen opens into the search.
         Clicou_Buscar()
+    End Sub
+
+    ''' <summary>
+    ''' The prints of the side panels the menu gives the maintenance: slips (laser) and booklets of the accounts chosen,
+    ''' and the slips by e-mail; no layout of invoices exists, so their items stay hidden.
+    ''' </summary>
+    Private Sub Ligar_Paineis_Laterais(Lateral As MaintenanceSidePanel, Lateral_Minha_Lista As MyListMaintenanceSidePanel)
+        If Lateral IsNot Nothing Then
+            Lateral.Menu_Emite_Faturas.Visibility = Visibility.Collapsed
+            AddHandler Lateral.Clicou_Impressao_Boleto_Laser, Sub() Botao_Imprimir_Click(Lateral.B_Impressoes, Nothing)
+            AddHandler Lateral.Clicou_Impressao_Carne, AddressOf Imprimir_Carnes
+            AddHandler Lateral.Clicou_Email_Boleto_Laser, Sub() Tela_Financeiro_Minha_Lista_Manutencao_Imprimir(Lateral.B_Email, EventArgs.Empty)
+        End If
+        If Lateral_Minha_Lista IsNot Nothing Then
+            CType(Lateral_Minha_Lista.Emite_Faturas_Minha_Lista.Parent, MenuItem).Visibility = Visibility.Collapsed
+            AddHandler CType(Lateral_Minha_Lista.Emite_Boletos_Minha_Lista.Parent, MenuItem).Click, Sub() Botao_Imprimir_Click(Lateral_Minha_Lista.B_Impressoes_Minha_Lista, Nothing)
+            AddHandler CType(Lateral_Minha_Lista.Emite_Carnes_Minha_Lista.Parent, MenuItem).Click, Sub() Imprimir_Carnes()
+        End If
+    End Sub
+
+    ''' <summary>The booklets (Carne_Laser) of the accounts chosen, as the booklets screen generates and opens them.</summary>
+    Private Async Sub Imprimir_Carnes()
+        Dim Contas = Me.Controlador.Lista_Selecionados.Select(Function(C) C.Ordem).ToList()
+        If Contas.Count = 0 Then
+            Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", "Selecione ao menos uma conta.")
+            Exit Sub
+        End If
+        Dim Erros As New List(Of String)
+        Dim Gerador As New Classe_Gera_Boletos(Sub(Recusadas) Erros.AddRange(Recusadas), Nothing, Nothing) With {.Carne = True}
+        Await Task.Run(Sub() Gerador.Gerar_Boletos(Contas, Tela_De_Origem.Cadastro_Carnes))
+        If Gerador.Processados.Count > 0 Then Gerador.Abrir_Boletos()
+        If Erros.Count > 0 Then Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", String.Join(vbCrLf, Erros))
     End Sub
 
     ''' <summary>The print, e-mail and columns buttons above the footer.</summary>
@@ -163,8 +196,18 @@ Partial Public Class Tela_Financeiro_Minha_Lista_Manutencao
         S9_Utilitarios_Dados.Arquivos_Ajuda.Abrir_Ajuda(Me.Tela_Enum)
     End Sub
 
+    ''' <summary>The settings of the maintenance of its kind (receivables or payables), as the fiscal variant opens them.</summary>
     Public Overrides Sub Clicou_Menu_Configurar()
-        Bt_Colunas_Click(Me.MenuItem_Opcoes, Nothing)
+        Dim Tela_Configurar As UserControl
+        If Controlador_Dados.Tipo_RecPag = Pagar_Receber.Pagar Then
+            Tela_Configurar = New UC_Financeiro_Manutencao_Contas_Pagar_Configuracao(Controlador_Dados.Configuracoes_Manutencao)
+        ElseIf Classe_Permissoes_Telas_Configuracao.MANUTENCAO_CONTAS_RECEBER Then
+            Tela_Configurar = New UC_Financeiro_Manutencao_Receber_Configuracao(Controlador_Dados.Configuracoes_Manutencao)
+        Else
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", "O funcionário '" & Ambiente.Usuario_Atual.Instancia.Apelido & "' não tem permissão para abrir a tela de configurações.", Botao_Focado:=Me.MenuItem_Opcoes)
+            Exit Sub
+        End If
+        Modulo_Animacoes.Exibir_Tela(Tela_Configurar, Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
     End Sub
 
     ''' <summary>Settles the accounts chosen through the receipt/payment screen.</summary>

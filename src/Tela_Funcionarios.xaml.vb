@@ -1325,7 +1325,7 @@ Partial Public Class Tela_Funcionarios
         _Pesquisa_Funcionario = New Tela_Busca_Simples(Of S9DbContext, Funcionarios, Funcionarios, Classe_Funcionarios, Tela_Funcionarios)("Funcionários - Busca", {"Busca_Simples_Funcionarios",
                                                                                                                                                "Busca_Media_Funcionarios",
                                                                                                                                                "Busca_Completa_Funcionarios"},
-                                                                                                                                               "", "", "Nome", New Tela_Funcionarios_Busca_Filtro(), Nothing, Nothing, False, False, Nothing, "", "Últimos Acessados", Nothing, True, Nothing, False, , New Classe_Funcionarios(False, False), Nothing, Nothing, "", Nothing)
+                                                                                                                                               "", "", "Nome", New Tela_Funcionarios_Busca_Filtro(), Nothing, Nothing, False, False, New Tela_Funcionarios_Busca_Filtro_Simples(), "", "Últimos Acessados", Nothing, True, Nothing, False, , New Classe_Funcionarios(False, False), Nothing, Nothing, "", Nothing)
 
         With _Pesquisa_Funcionario.Controlador.Controlador_Filtro
 

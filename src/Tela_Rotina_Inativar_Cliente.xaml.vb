@@ -163,10 +163,14 @@ Public Class Tela_Rotina_Inativar_Cliente
 
         Try
 
+            ' The customers inactivated, listed once done (the controller empties its list).
+            Dim Inativados = If(Controlador.Lista_Clientes, Enumerable.Empty(Of Classe_Inativar_Cli_For_Linhas)()).Select(Function(C) New Classe_Codigo_Ordem With {.Codigo = C.Codigo, .Ordem = C.Ordem, .Nome = C.Nome}).ToList()
 
             Controlador.Inativa_Clientes()
 
-            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", "Registros inativados com sucesso.",,,,,,, B_Inativar)
+            Dim Tela_Inativados As New Tela_Clientes_Inativados(B_Inativar) With {.Lista_Inativados = Inativados}
+            Tela_Inativados.Lista_Cadastrados.GetBindingExpression(Controls.ItemsControl.ItemsSourceProperty)?.UpdateTarget()
+            Modulo_Animacoes.Exibir_Tela(Tela_Inativados, Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
 
         Catch ex As Exception
 

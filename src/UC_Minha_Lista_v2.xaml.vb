@@ -47,6 +47,12 @@ Partial Public Class Tela_Financeiro_Minha_Lista_Junta_Lote
 
         Titulo_Grid.Text = "Cartões Encontrados"
 
+        ' The list of the batch is its own view (MinhaListaV2View), in the place of the base list.
+        For Each Elemento As UIElement In Grid_Minha_Lista.Children
+            Elemento.Visibility = Visibility.Collapsed
+        Next
+        Grid_Minha_Lista.Children.Add(New MinhaListaV2View)
+
         ' Click dos links.
         Me.AddHandler(JaltaRioControls.JaltaRioDataGridCell.Coluna_Botao_ClickEvent, New JaltaRioControls.JaltaRioDataGridCell.Coluna_Botao_ClickEventHandler(AddressOf DataGrid_Botao_Clicou))
 

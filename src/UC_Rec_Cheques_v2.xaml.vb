@@ -543,5 +543,20 @@ Public Class ChequeReceiptControl
     End Sub
 #End Region
 
+    Private _Ajuda_Leitura_Cheque As Ajuda_Leitura_Cheque
+    Private Sub B_Ajuda_Leitura_Cheque_MouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles B_Ajuda_Leitura_Cheque.MouseUp
+        If _Ajuda_Leitura_Cheque Is Nothing OrElse _Ajuda_Leitura_Cheque.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechado Then
+            _Ajuda_Leitura_Cheque = New Ajuda_Leitura_Cheque
+            _Ajuda_Leitura_Cheque.Mostrar(Me, B_Ajuda_Leitura_Cheque)
+        End If
+    End Sub
+
+    Private _Ajuda_Tela_Cheque As Ajuda_Tela_Cheque
+    Private Sub B_Ajuda_Tela_Cheque_MouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles B_Ajuda_Tela_Cheque.MouseUp
+        If _Ajuda_Tela_Cheque Is Nothing OrElse _Ajuda_Tela_Cheque.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechado Then
+            _Ajuda_Tela_Cheque = New Ajuda_Tela_Cheque
+            _Ajuda_Tela_Cheque.Mostrar(Me, B_Ajuda_Tela_Cheque)
+        End If
+    End Sub
 
 End Class

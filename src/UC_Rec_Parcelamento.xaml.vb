@@ -429,4 +429,12 @@ Public Class InstallmentScreen
             End If
         End If
     End Sub
+
+    Private _Ajuda_Tela_Carne As Ajuda_Tela_Carne
+    Private Sub B_Ajuda_Tela_Carne_MouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles B_Ajuda_Tela_Carne.MouseUp
+        If _Ajuda_Tela_Carne Is Nothing OrElse _Ajuda_Tela_Carne.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechado Then
+            _Ajuda_Tela_Carne = New Ajuda_Tela_Carne
+            _Ajuda_Tela_Carne.Mostrar(Me, B_Ajuda_Tela_Carne)
+        End If
+    End Sub
 End Class

@@ -57,6 +57,21 @@ Public Class UC_Transferencia_Filiais_Produtos
         Editar_Prod_Serv(TryCast(Grid_Produtos.SelectedItem, Movimento_Item_Saida))
     End Sub
 
+    ''' <summary>The serial numbers or the lots of the item double-clicked, over the transfer.</summary>
+    Private Sub Grid_Produtos_MouseDoubleClick(sender As Object, e As MouseButtonEventArgs) Handles Grid_Produtos.MouseDoubleClick
+        Dim Item = TryCast(Grid_Produtos.SelectedItem, Movimento_Item_Saida)
+        If Item Is Nothing Then Exit Sub
+        Dim Tela As UserControl
+        If Item.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Serie.Count > 0 Then
+            Tela = New UC_Transferencia_Entre_Filiais_Visualizar_Series(Tela_Pai, Item)
+        ElseIf Item.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Lote.Count > 0 Then
+            Tela = New UC_Transferencia_Filiais_Visualizar_Lotes(Tela_Pai, Item)
+        Else
+            Exit Sub
+        End If
+        Modulo_Animacoes.Exibir_Tela(Tela, Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
+    End Sub
+
     Private Sub PART_Remover_Click(sender As Object, e As RoutedEventArgs) Handles PART_Remover.Click
 
         If Grid_Produtos.SelectedItems.Count = 0 Then
