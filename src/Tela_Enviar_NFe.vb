@@ -170,6 +170,14 @@ Public Partial Class Tela_Enviar_NFe
         Ocultar_Tela(Me, 300, 0, True, Sub() RaiseEvent Fechou_tela(), False)
     End Sub
 
+    ''' <summary>Shows the screen over Container_Raiz (Container_Desabilitar disabled); completes when it is closed.</summary>
+    Public Function Exibir(Container_Raiz As Grid, Container_Desabilitar As Grid) As Task
+        Dim Fechou As New TaskCompletionSource(Of Boolean)
+        AddHandler Fechou_tela, Sub() Fechou.TrySetResult(True)
+        Exibir_Tela(Me, Container_Raiz, Container_Desabilitar, True, 300, 0, True, Nothing, Nothing, True, Nothing)
+        Return Fechou.Task
+    End Function
+
     Public Sub Imprimir_Danfe()
         B_Danfe_Click()
     End Sub

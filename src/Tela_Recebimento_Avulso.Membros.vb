@@ -74,6 +74,21 @@ Partial Public Class Tela_Recebimento_Avulso
         Next
     End Function
 
+    ''' <summary>
+    ''' The note menu's entry: the sale chosen is read into Controlador_Movimento and its note sending (NF-e, NFC-e)
+    ''' is shown over the list; without a sale chosen the user is asked for one.
+    ''' </summary>
+    Private Sub Enviar_Notas()
+        If Controlador.Item_Selecionado Is Nothing Then
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", "Selecione uma saída para enviar a sua nota.", Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, DataGrid_Resultados)
+            Exit Sub
+        End If
+        Controlador.Carrega_Configuracoes_Tela_Recebimento()
+        Controlador.Controlador_Movimento.Acha1(Controlador.Item_Selecionado.Ordem, True, False)
+        Dim Tela As New Tela_Recebimento_Avulso_Envio_Notas(Controlador.Controlador_Movimento)
+        Tela.Exibir(Tela_Raiz, Tela_Em_Si)
+    End Sub
+
     ''' <summary>Shows the note of each movement given in the note screen, the movement read into Controlador_Movimento, one after the other.</summary>
     Private Async Function Visualizar_Notas(Controlador_Movimento As Classe_Movimento_Saida_Tela_Saida, Ordens_Movimentos As Integer(),
                                             Raiz As Grid, Em_Si As Grid, Margem As Thickness) As Task

@@ -335,6 +335,8 @@ Public Class Tela_Recebimento_Avulso
 
                 UC.Tela_Pai = Me
                 Modulo_Animacoes.Exibir_Tela(UC, Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Sub() UC.MoveFocus(New Input.TraversalRequest(Input.FocusNavigationDirection.Next)), Nothing, True, Nothing)
+            Case "B_IMPRIMIR_NOTA"
+                Enviar_Notas()
         End Select
     End Sub
     Private Async Sub B_Atualizar_Click() Handles B_Atualizar.Click

@@ -7,6 +7,23 @@ Imports Log_Enum = S9_Classe_Dados.Util.Log.[Enum]
 Partial Public Class Tela_Recebimento_Avulso_Envio_Notas
     Inherits UserControl
 
+    ''' <summary>
+    ''' Does not return until B_Voltar_Click completes _Task, so the caller resumes only after the
+    ''' user leaves this screen.
+    ''' </summary>
+    Public Async Function Exibir(Tela_Raiz As Grid, Tela_Destino As Grid) As Task
+        Await Modulo_Animacoes.Exibir_TelaAsync(Me, Tela_Raiz, Tela_Destino)
+
+        Await _Task.Task
+    End Function
+
+    Private Async Sub B_Voltar_Click()
+        Await Modulo_Animacoes.Ocultar_TelaAsync(Me)
+
+        ' Completing this releases the caller waiting in Exibir.
+        _Task.SetResult(Nothing)
+    End Sub
+
 #Region "Funções"
 
     Private Async Function Commit() As Task

@@ -63,6 +63,7 @@ Public Class Tela_Recebimento_Avulso_Envio_Notas
 
     Private Async Sub B_Voltar_Click() Handles B_Voltar.Click
         Await Funcao_Geral.Migrar_Centro_de_Custo_Para_Array_API()
+        Await S9_Funcoes.Modulo_Animacoes.Ocultar_TelaAsync(Me)
     End Sub
 
     Private Sub Tela_Movimento_Atalho_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
@@ -160,7 +161,7 @@ Public Class Tela_Recebimento_Avulso_Envio_Notas
                          & "Nota número n." & Me.Controlador_Movimento.CONTROLE_NOTA.Itens_Documento.Documento_DT.Numero_Movimento & ".")
         End If
 
-        Dim Tela As Tela_Enviar_NFe = New Tela_Enviar_NFe(Me.Controlador_Movimento)
+        Dim Tela As Tela_Enviar_NFe = New Tela_Enviar_NFe(Me.Tela_Raiz, Me.Tela_Em_Si, Enumerador.Movimento.Identificacao_Documento.NFe) With {.Controlador = Me.Controlador_Movimento.Controlador_Movimento_NFe}
         ' The send screen is awaited, so NFe_Processar_Envio runs only after it closes.
         Await Tela.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si)
 
@@ -190,8 +191,7 @@ Public Class Tela_Recebimento_Avulso_Envio_Notas
     Private Async Function Exibir_Tela_Observacoes() As Task
         'Executa validação de eXIBIR TELA OBSERVAÇÃO
 
-        Dim Tela_Observacao = New S9_Telas.Tela_Observacao(Me.Controlador_Movimento, Me.Controlador_Movimento.CONTROLE_NOTA)
-        Tela_Observacao.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si)
+        Modulo_Movimento_Saida.Exibir_Tela_Observacoes(Me, Me.Controlador_Movimento)
 
     End Function
 
@@ -231,8 +231,8 @@ Public Class Tela_Recebimento_Avulso_Envio_Notas
             Me.Controlador_Movimento.CONTROLE_NOTA.Documento_Destinatario.CPF_CNPJ = "0"
         End If
 
-        Tela_Envio.B_Enviar_Danfe.IsEnabled = False
-        Tela_Envio.B_Enviar_Danfe_Complementar.IsEnabled = False
+        Tela_Envio.B_Danfe.IsEnabled = False
+        Tela_Envio.B_Email.IsEnabled = False
         ' The two DANFE buttons on the send screen are disabled before this five-second pause, and
         ' nothing in this routine turns them back on.
         System.Threading.Thread.Sleep(5000)
@@ -242,12 +242,12 @@ Public Class Tela_Recebimento_Avulso_Envio_Notas
         Dim T_Processo_Concluido_XML = Task.Run(
                 Async Function()
                     If Substitui_Nota_Por_No_Tracking Then
-                        If Await Tela_Envio.Substitui_Nota_Por_No_Tracking(Me.Controlador_Movimento) = False Then
+                        If Await Me.Substitui_Nota_Por_No_Tracking(Tela_Envio) = False Then
                             Exit Function
                         End If
                     End If
 
-                    If Not Me.Controlador_Movimento.NFe_Processar_Envio_Email(Of Classe_NFe_Processar_Impressão)() Then
+                    If Not Me.Controlador_Movimento.NFe_Processar_Envio_Email() Then
                         Exit Function
                     End If
 
@@ -350,7 +350,7 @@ Public Class Tela_Recebimento_Avulso_Envio_Notas
             Me.Controlador_Movimento.Replica_Dado_NOTA_ITEM(Utilitario_Controlador_DT.Enum_Combo_Replica_DADOS_NOTA_ITEM.FRETE_MODAL)
         End If
 
-        Dim Tela As Tela_Enviar_NFe = New Tela_Enviar_NFe(Me.Controlador_Movimento)
+        Dim Tela As Tela_Enviar_NFe = New Tela_Enviar_NFe(Me.Tela_Raiz, Me.Tela_Em_Si, Enumerador.Movimento.Identificacao_Documento.NFCe) With {.Controlador = Me.Controlador_Movimento.Controlador_Movimento_NFe}
         Await Tela.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si)
 
 
@@ -382,6 +382,6 @@ Public Class Tela_Recebimento_Avulso_Envio_Notas
     ''' Every entry is tagged with the TELA_RECEBIMENTO_AVULSO screen identifier.
     ''' </summary>
     Private Async Function Grava_Log_V2(Tipo As S9_Classe_Dados.Util.Log.[Enum].Acao_INTERMEDIARIO, Texto As String) As Task
-        Await S9_Classes.Utilitario_S9.Grava_Log_Em_SQL(Utilitario_S9.Identificacao_Telas.TELA_RECEBIMENTO_AVULSO, Tipo, Texto)
+        Await S9_Classe_Dados.Util.Log.Log.EscreverAsync(S9_Classe_Dados.Util.Log.[Enum].Modulo.Movimento, S9_Classe_Dados.Util.Log.[Enum].Telas.Recebimento_Avulso_Envio_Notas, Tipo, Texto)
     End Function
 End Class

@@ -78,6 +78,48 @@ Public Class Classe_Recebimento_Avulso
             End Set
         End Property
 
+        ''' <summary>
+        ''' The note sending's steps for features this program keeps no data for, each off unless its setting is
+        ''' stored: the cost sharing by person (the cost centre the sale's accounts take), the freight replication over
+        ''' the items, the standalone-note customer (no observation screen), the economic group's classification, the
+        ''' single slip after an NFC-e, and the collection regime's percentage on the net price (0: none).
+        ''' </summary>
+        Public ReadOnly Property RATEIO_POR_PESSOA As Boolean
+            Get
+                Return Ler(False)
+            End Get
+        End Property
+
+        Public ReadOnly Property FRETE_REPLICA_MODAL As Boolean
+            Get
+                Return Ler(False)
+            End Get
+        End Property
+
+        Public ReadOnly Property CLIENTE_NOTA_AVULSA As Boolean
+            Get
+                Return Ler(False)
+            End Get
+        End Property
+
+        Public ReadOnly Property GRUPO_ECONOMICO_VALIDACAO As Boolean
+            Get
+                Return Ler(False)
+            End Get
+        End Property
+
+        Public ReadOnly Property BOLETO_UNICO As Boolean
+            Get
+                Return Ler(False)
+            End Get
+        End Property
+
+        Public ReadOnly Property REGIME_RECOLHIMENTO_PERCENTUAL_PRECO_LIQUIDO As Decimal
+            Get
+                Return Ler(0D)
+            End Get
+        End Property
+
         ''' <summary>The exit screen chosen, Saida when the one stored is unknown.</summary>
         Public ReadOnly Property Tela_Saida As Telas_Movimento
             Get

@@ -1253,6 +1253,11 @@ Public MustInherit Class Classe_Movimento
     ''' <summary>The movement's electronic note met an error (Controlador_Movimento_NFe.Erro): the screen shows it.</summary>
     Public Event NFe_Ocorreu_Erro(ex As Exception)
 
+    ''' <summary>Tells the screen of an error in a step of the movement's note taken by a derived controller.</summary>
+    Protected Sub Informar_Erro_NFe(ex As Exception)
+        RaiseEvent NFe_Ocorreu_Erro(ex)
+    End Sub
+
     ''' <summary>The note being sent has no exit date yet (Controlador_Movimento_NFe.Chama_Tela_Data_Saida): the screen asks for it.</summary>
     Public Event Chama_Tela_Data_Saida_NFe()
 
