@@ -116,6 +116,7 @@ Public Class Recebimento_Pagamento_Testes
         Assert.Equal(12, Repassado.Ordem_Formas_Recebimento_Pagamento)
         Assert.Equal(Aberto, Outro.Situacao)
         Assert.Equal(5, Deposito.Ordem_Cli_For)
+        Assert.Equal(12, Deposito.Ordem_Formas_Recebimento_Pagamento)
     End Sub
 
     <Fact>
@@ -163,20 +164,34 @@ Public Class Recebimento_Pagamento_Testes
         Assert.True(Classe_Financeiro_Contas_Lancamento_v2.Baixadas_Desde({Conta_Paga, Cheque}))
     End Sub
 
+    Private Shared Function Credito(Ordem As Integer, Valor As Decimal, Tipo As Pagar_Receber) As Financeiro_Contas
+        Return New Financeiro_Contas With {.Ordem = Ordem, .Valor_Total = Valor, .Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipo), .Data_Emissao = #1/1/2026#,
+                                           .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)}
+    End Function
+
+    ''' <summary>
+    ''' The credit a receipt uses leaves the customer's credit (payables) one entry per account touched; a payment's leaves
+    ''' the company's credit with the supplier (receivables).
+    ''' </summary>
     <Fact>
-    Public Sub Credito_Usado_Na_Baixa_Sai_Do_Credito_Do_Cliente()
-        Dim Credito As New Financeiro_Contas With {.Ordem = 4, .Valor_Total = 100D, .Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Pagar),
-                                                   .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)}
+    Public Sub Credito_Usado_Na_Baixa_Sai_Do_Credito_Do_Cliente_Ou_Da_Empresa_No_Pagamento()
+        Dim Antigo = Credito(4, 20D, Pagar_Receber.Pagar), Novo = Credito(6, 100D, Pagar_Receber.Pagar), Da_Empresa = Credito(8, 50D, Pagar_Receber.Receber)
+        Dim Contas = {Antigo, Novo, Da_Empresa}.AsQueryable()
+        Dim Entradas = {4, 6, 8}.Select(Function(O) New View_Financeiro_Credito With {.Ordem_Cli_For = 5, .Ordem_Financeiro_Contas = O}).AsQueryable()
         Dim Recebimento_Com_Credito = Recebimento(Conta(30D, Date.Today))
         Recebimento_Com_Credito.Linha.Credito_Valor = 30D
 
-        Dim Entrada = Classe_Financeiro_Contas_Manutencao_v2.Retirar_Credito_Usado(Recebimento_Com_Credito, {Credito}.AsQueryable(),
-            {New View_Financeiro_Credito With {.Ordem_Cli_For = 5, .Ordem_Financeiro_Contas = 4}}.AsQueryable(), 5, 1, #5/4/2026#, "Baixa")
+        Dim Usados = Classe_Financeiro_Contas_Manutencao_v2.Retirar_Credito_Usado(Recebimento_Com_Credito, Contas, Entradas, 5, 1, #5/4/2026#, "Baixa")
 
-        Assert.Equal(30D, Credito.Valor_Pago)
-        Assert.Equal(4, Entrada.Ordem_Financeiro_Contas)
-        Assert.Equal(30D, Entrada.Valor)
-        Assert.Equal(CInt(Credito_Fornecedor_Acao_Valor_Movimentado.Retirada_Empresa_Para_Cliente).ToString(), Entrada.Acao)
+        Assert.Equal({4, 6}, Usados.Select(Function(E) E.Ordem_Financeiro_Contas))
+        Assert.Equal({20D, 10D}, Usados.Select(Function(E) E.Valor))
+        Assert.All(Usados, Sub(E) Assert.Equal(CInt(Credito_Fornecedor_Acao_Valor_Movimentado.Retirada_Empresa_Para_Cliente).ToString(), E.Acao))
+        Assert.Equal(0D, Da_Empresa.Valor_Pago)
+
+        Dim Pagamento As New Classe_Formas_Recebimento_Pagamento_v2(Pagar_Receber.Pagar, Tela_De_Origem.Contas_A_Pagar)
+        Pagamento.Linha.Credito_Valor = 15D
+        Assert.Equal(8, Assert.Single(Classe_Financeiro_Contas_Manutencao_v2.Retirar_Credito_Usado(Pagamento, Contas, Entradas, 5, 1, #5/4/2026#, "Baixa")).Ordem_Financeiro_Contas)
+        Assert.Equal(15D, Da_Empresa.Valor_Pago)
     End Sub
 
     <Fact>
@@ -194,6 +209,79 @@ Public Class Recebimento_Pagamento_Testes
         Assert.Equal(Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Pagar), Credito.Pagar_Receber)
         Assert.Equal(5, Credito.Ordem_Cli_For)
         Assert.Equal(0D, Com_Troco.Linha.Troco)
+    End Sub
+
+    ''' <summary>A payment's change kept as credit and its tab amount are the mirror of a receipt's: the supplier owes them.</summary>
+    <Fact>
+    Public Sub Pagamento_Com_Troco_Em_Credito_E_Conta_Caderno_Fica_Com_O_Fornecedor()
+        Dim Pagamento As New Classe_Formas_Recebimento_Pagamento_v2(Pagar_Receber.Pagar, Tela_De_Origem.Contas_A_Pagar, 0, 0, 0,
+                                                                     New ObservableCollection(Of Informacoes_Contas_Recebimento_Pagamento)({Conta(90D, Date.Today)}))
+        Pagamento.Linha.Dinheiro_Valor = 80D
+        Pagamento.Linha.Conta_Caderno_Valor = 20D
+        Pagamento.Transforma_Troco_Em_Credito = True
+        Pagamento.Confirmar_Recebimento(False)
+
+        Dim Credito = Classe_Financeiro_Contas_Manutencao_v2.Troco_Em_Credito(Pagamento, 5, 1, #5/4/2026#, "Pagamento")
+        Dim Caderno = Classe_Financeiro_Contas_Manutencao_v2.Lancamento_Conta_Caderno(Pagamento, 5, 1, #5/4/2026#, "Pagamento")
+
+        Assert.Equal(10D, Credito.Valor_Total)
+        Assert.Equal(Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber), Credito.Pagar_Receber)
+        Assert.Equal(20D, Caderno.Valor_Base)
+        Assert.Equal("E", Caderno.Tipo_Operacao)
+    End Sub
+
+    ''' <summary>
+    ''' Undoing a settlement reverses what it wrote besides its accounts: the credit it used goes back to its account, its
+    ''' credit, tab and bank entries go, the unidentified entry it took in is unidentified again; not once its tab entry was paid.
+    ''' </summary>
+    <Fact>
+    Public Sub Desfazer_Baixa_Devolve_Credito_E_Apaga_Lancamentos_Caderno_E_Bancario()
+        Dim Retirada = CInt(Credito_Fornecedor_Acao_Valor_Movimentado.Retirada_Empresa_Para_Cliente).ToString()
+        Dim Usado = Credito(4, 50D, Pagar_Receber.Pagar)
+        Usado.Valor_Pago = 50D
+        Usado.Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Efetivada)
+        Dim Creditos As New List(Of View_Financeiro_Credito) From {
+            New View_Financeiro_Credito With {.Ordem_Financeiro_Contas = 4, .Valor = 30D, .Acao = Retirada, .Ordem_Formas_Recebimento_Pagamento_Origem = 9},
+            New View_Financeiro_Credito With {.Ordem_Financeiro_Contas = 7, .Valor = 5D, .Acao = "1", .Ordem_Formas_Recebimento_Pagamento_Origem = 9},
+            New View_Financeiro_Credito With {.Ordem_Financeiro_Contas = 4, .Valor = 20D, .Acao = Retirada, .Ordem_Formas_Recebimento_Pagamento_Origem = 3}}
+        Dim Cadernos As New List(Of View_Financeiro_Contas_Busca_Conta_Caderno) From {New View_Financeiro_Contas_Busca_Conta_Caderno With {.Valor_Base = 10D, .Ordem_Formas_Recebimento_Pagamento_Origem = 9}}
+        Dim Feito As New Financeiro_Contas_Bancarias_Lancamentos With {.Valor = 40D, .Ordem_Formas_Recebimento_Pagamento_Origem = 9}
+        Dim Tomado As New Financeiro_Contas_Bancarias_Lancamentos With {.Valor = 15D, .Ordem_Cli_For = 5, .Ordem_Formas_Recebimento_Pagamento = 9}
+        Dim Bancarios As New List(Of Financeiro_Contas_Bancarias_Lancamentos) From {Feito, Tomado}
+
+        Cadernos(0).Valor_Pago = 10D
+        Assert.Throws(Of Campo_Incorreto)(Sub() Classe_Formas_Recebimento_Pagamento_v2.Desfazer_Lancamentos(9, {Usado}.AsQueryable(), Creditos, Cadernos, Bancarios))
+        Cadernos(0).Valor_Pago = 0D
+        Classe_Formas_Recebimento_Pagamento_v2.Desfazer_Lancamentos(9, {Usado}.AsQueryable(), Creditos, Cadernos, Bancarios)
+
+        Assert.Equal(20D, Usado.Valor_Pago)
+        Assert.Equal(Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto), Usado.Situacao)
+        Assert.Equal(3, Assert.Single(Creditos).Ordem_Formas_Recebimento_Pagamento_Origem)
+        Assert.Empty(Cadernos)
+        Assert.Same(Tomado, Assert.Single(Bancarios))
+        Assert.Equal(0, Tomado.Ordem_Cli_For)
+    End Sub
+
+    ''' <summary>
+    ''' The goods given back in a simple exchange pay as money does; what they are worth above the sale is the customer's
+    ''' credit under the exchange's account, not change.
+    ''' </summary>
+    <Fact>
+    Public Sub Produtos_Trocados_Acima_Da_Venda_Viram_Credito_Do_Cliente()
+        Dim Venda = Recebimento(Conta(100D, Date.Today))
+        Venda.Valor_Produtos_Trocados = 60D
+        Assert.Equal(40D, Venda.Valor_Faltante)
+        Assert.Null(Classe_Financeiro_Contas_Manutencao_v2.Credito_Da_Troca(Venda, 5, 1, #5/4/2026#, "Troca"))
+
+        Venda.Valor_Produtos_Trocados = 130D
+        Venda.Linha.Dinheiro_Valor = 10D
+        Venda.Ordem_Plano_Contas3_Troca = 8
+        Assert.Equal(30D, Venda.Credito_Troca)
+        Assert.Equal(10D, Venda.Troco)
+        Dim Credito = Classe_Financeiro_Contas_Manutencao_v2.Credito_Da_Troca(Venda, 5, 1, #5/4/2026#, "Troca")
+        Assert.Equal(30D, Credito.Valor_Total)
+        Assert.Equal(8, Credito.Ordem_Plano_Contas3)
+        Assert.Equal(Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Pagar), Credito.Pagar_Receber)
     End Sub
 
     <Fact>

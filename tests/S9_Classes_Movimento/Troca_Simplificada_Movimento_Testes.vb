@@ -36,6 +36,7 @@ Public Class Troca_Simplificada_Movimento_Testes
 
         Assert.Equal({Confirmada, Gravada}, Classe_Movimento_Saida_Tela_Saida.Entradas_Gravar_Com_Venda(Venda, {Confirmada, Gravada, Pendente}))
         Assert.False(Confirmada.Linha.Efetivado_Estoque.GetValueOrDefault())
+        Assert.Equal({30, 30, 0}, {Confirmada, Gravada, Pendente}.Select(Function(E) E.Linha.Ordem_Movimento_Troca))
 
         Venda.Efetivado_Estoque = True
         Classe_Movimento_Saida_Tela_Saida.Entradas_Gravar_Com_Venda(Venda, {Confirmada, Gravada, Pendente})
@@ -43,6 +44,18 @@ Public Class Troca_Simplificada_Movimento_Testes
         Assert.Equal(2D, Confirmada.Controlador_Itens.Lista_Sem_Excluidos(0).Linha_Banco_Dados.Estoque_Efetivado)
         Assert.False(Gravada.Linha.Efetivado_Estoque.GetValueOrDefault())
         Assert.False(Pendente.Linha.Efetivado_Estoque.GetValueOrDefault())
+    End Sub
+
+    ''' <summary>Undoing a sale undoes the returns of its exchange whose goods count in the stock, and only those.</summary>
+    <Fact>
+    Public Sub Desefetivar_Venda_Desfaz_As_Devolucoes_Da_Sua_Troca()
+        Dim Movimentos = {New S9_Classe_Dados.Movimento With {.Ordem = 40, .Ordem_Movimento_Troca = 30, .Efetivado_Estoque = True},
+                          New S9_Classe_Dados.Movimento With {.Ordem = 41, .Ordem_Movimento_Troca = 30, .Efetivado_Estoque = False},
+                          New S9_Classe_Dados.Movimento With {.Ordem = 42, .Ordem_Movimento_Troca = 31, .Efetivado_Estoque = True},
+                          New S9_Classe_Dados.Movimento With {.Ordem = 43, .Efetivado_Estoque = True}}.AsQueryable()
+
+        Assert.Equal({40}, Classe_Movimento_Saida_Tela_Saida.Entradas_Da_Troca(30, Movimentos))
+        Assert.Empty(Classe_Movimento_Saida_Tela_Saida.Entradas_Da_Troca(0, Movimentos))
     End Sub
 
     ''' <summary>An item given back comes into the return of its sale not counting in the stock, as the sale's item did.</summary>
@@ -62,6 +75,11 @@ Public Class Troca_Simplificada_Movimento_Testes
 
         Assert.Equal(0D, Assert.Single(Devolucao.Controlador_Itens.Lista_Sem_Excluidos).Linha_Banco_Dados.Estoque_Efetivado)
         Assert.Equal(20D, Venda.Valor_Total_Produtos_Trocados)
+        ' Only a return confirmed with the sale pays for it.
+        Assert.Equal(0D, Venda.Controlador_Formas_Recebimento_Pagamento.Valor_Produtos_Trocados)
+        Devolucao.Confirmado = True
+        Venda.Calcular_Valor_Produtos_Trocados()
+        Assert.Equal(20D, Venda.Controlador_Formas_Recebimento_Pagamento.Valor_Produtos_Trocados)
     End Sub
 
 End Class

@@ -164,6 +164,28 @@ Public Class Financeiro_Contas_Bancarias_Lancamentos
         End Set
     End Property
 
+    Private _Ordem_Formas_Recebimento_Pagamento_Origem As Integer
+    ''' <summary>The settlement whose bank-account amount the entry is; undoing it deletes the entry.</summary>
+    Public Property Ordem_Formas_Recebimento_Pagamento_Origem As Integer
+        Get
+            Return _Ordem_Formas_Recebimento_Pagamento_Origem
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Formas_Recebimento_Pagamento_Origem, value)
+        End Set
+    End Property
+
+    Private _Ordem_Formas_Recebimento_Pagamento As Integer
+    ''' <summary>The settlement that took the unidentified entry in; undoing it leaves the entry unidentified again.</summary>
+    Public Property Ordem_Formas_Recebimento_Pagamento As Integer
+        Get
+            Return _Ordem_Formas_Recebimento_Pagamento
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Formas_Recebimento_Pagamento, value)
+        End Set
+    End Property
+
     ''' <summary>The value of the entry (Valor), as the statement screens name it.</summary>
     <NotMapped>
     Public Property Valor_Lancamento As Decimal

@@ -878,6 +878,17 @@ Public Class Movimento
         End Set
     End Property
 
+    Private _Ordem_Movimento_Troca As Integer
+    ''' <summary>The sale a simple exchange's return was written with (its goods pay for it); undoing the sale undoes it.</summary>
+    Public Property Ordem_Movimento_Troca As Integer
+        Get
+            Return _Ordem_Movimento_Troca
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Movimento_Troca, value)
+        End Set
+    End Property
+
     Private _Tipo_Operacao As String
     ''' <summary>The kind of the movement's operation (its Operacoes.Tipo).</summary>
     Public Property Tipo_Operacao As String

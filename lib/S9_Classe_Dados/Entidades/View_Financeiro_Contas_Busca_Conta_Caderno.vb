@@ -225,6 +225,17 @@ Public Class View_Financeiro_Contas_Busca_Conta_Caderno
         End Set
     End Property
 
+    Private _Ordem_Formas_Recebimento_Pagamento_Origem As Integer
+    ''' <summary>The settlement whose tab-account amount the entry is; undoing it deletes the entry.</summary>
+    Public Property Ordem_Formas_Recebimento_Pagamento_Origem As Integer
+        Get
+            Return _Ordem_Formas_Recebimento_Pagamento_Origem
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Formas_Recebimento_Pagamento_Origem, value)
+        End Set
+    End Property
+
     ''' <summary>The customer's code and name (read by the maintenance's search through Ordem_Cli_For; not kept).</summary>
     Private _Codigo_Cliente As String
     <System.ComponentModel.DataAnnotations.Schema.NotMapped>

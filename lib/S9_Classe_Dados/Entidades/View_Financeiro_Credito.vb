@@ -113,4 +113,15 @@ Public Class View_Financeiro_Credito
         End Set
     End Property
 
+    Private _Ordem_Formas_Recebimento_Pagamento_Origem As Integer
+    ''' <summary>The settlement that wrote the entry (the credit it used or gave); undoing it reverses the entry.</summary>
+    Public Property Ordem_Formas_Recebimento_Pagamento_Origem As Integer
+        Get
+            Return _Ordem_Formas_Recebimento_Pagamento_Origem
+        End Get
+        Set(value As Integer)
+            SetProperty(_Ordem_Formas_Recebimento_Pagamento_Origem, value)
+        End Set
+    End Property
+
 End Class

@@ -243,7 +243,8 @@ Public Class Classe_Financeiro_Conta_Caderno_Manutencao_v2
     ''' <summary>
     ''' Writes the settlement confirmed on the payment screen (Formas_Recebimento_Pagamento), in one save: the entries
     ''' chosen by its kind (Baixar_Lancamentos), the payment with its cheques, card slips and instalments (and the
-    ''' accounts they make) and its bank-account amount as a bank entry. True when some entry was settled.
+    ''' accounts they make) and its bank-account amount as a bank entry (of the payment, Ordem_Formas_Recebimento_Pagamento_Origem).
+    ''' True when some entry was settled.
     ''' </summary>
     Public Function Gravar_Baixa() As Task(Of Boolean)
         Dim Formas = Formas_Recebimento_Pagamento
@@ -266,6 +267,7 @@ Public Class Classe_Financeiro_Conta_Caderno_Manutencao_v2
                     Dim Bancario = Classe_Financeiro_Contas_Manutencao_v2.Lancamento_Bancario(Formas, Primeiro.Ordem_Cli_For, Primeiro.Ordem_Filial, Data, Primeiro.Descricao, Tela_Origem)
                     If Bancario IsNot Nothing Then Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)().Add(Bancario)
                     Contexto.SaveChanges()
+                    If Bancario IsNot Nothing Then Bancario.Ordem_Formas_Recebimento_Pagamento_Origem = Registro.Ordem
                     Dim Formas_Contas = Formas.Controlador_Cheques.Lista_Formas_Contas.Concat(Formas.Controlador_Cartoes.Lista_Formas_Contas).
                                         Concat(Formas.Controlador_Parcelamento.Lista_Formas_Contas).ToList()
                     For Each Forma In Formas_Contas

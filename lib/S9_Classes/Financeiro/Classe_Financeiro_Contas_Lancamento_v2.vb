@@ -1,4 +1,5 @@
 Imports System.Collections.ObjectModel
+Imports System.Data.Entity
 Imports S9_Ambiente
 Imports S9_Ambiente.Enumerador.Financeiro
 Imports S9_Classe_Dados
@@ -309,9 +310,11 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
 
     ''' <summary>
     ''' Undoes the settlement of the account being edited and of those settled with it: they are open again without
-    ''' what was paid, and the accounts the settlement made (the rest of one paid in part, its cheques, card slips
-    ''' and installments) and the settlement are deleted. Raises Campo_Incorreto when the account was not settled
-    ''' or when an account the settlement made was settled since.
+    ''' what was paid, the accounts the settlement made (the rest of one paid in part, its cheques, card slips and
+    ''' installments, the change kept as credit) and the settlement are deleted, and what else it wrote is reversed
+    ''' (Classe_Formas_Recebimento_Pagamento_v2.Desfazer_Lancamentos: the credit it used given back, its credit, tab and
+    ''' bank entries deleted, the unidentified bank entries it took in unidentified again). Raises Campo_Incorreto when
+    ''' the account was not settled or when an account or entry the settlement made was settled since.
     ''' </summary>
     Public Sub Desefetivar()
         If Linha Is Nothing OrElse Linha.Ordem_Formas_Recebimento_Pagamento = 0 Then
@@ -325,6 +328,13 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
             If Baixadas_Desde(Geradas) Then
                 Throw New Campo_Incorreto("Situação", "Contas geradas neste recebimento já foram baixadas; desfaça-as antes.")
             End If
+            Dim Creditos = Contexto.Set(Of View_Financeiro_Credito)()
+            Dim Cadernos = Contexto.Set(Of View_Financeiro_Contas_Busca_Conta_Caderno)()
+            Dim Bancarios = Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)()
+            Creditos.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).Load()
+            Cadernos.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).Load()
+            Bancarios.Where(Function(B) B.Ordem_Formas_Recebimento_Pagamento_Origem = Registro OrElse B.Ordem_Formas_Recebimento_Pagamento = Registro).Load()
+            Classe_Formas_Recebimento_Pagamento_v2.Desfazer_Lancamentos(Registro, Contas, Creditos.Local, Cadernos.Local, Bancarios.Local)
             Contas.RemoveRange(Geradas)
             For Each Conta In Contas.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento = Registro).ToList()
                 Conta.Valor_Pago -= Conta.Valor_Total_Cobrado

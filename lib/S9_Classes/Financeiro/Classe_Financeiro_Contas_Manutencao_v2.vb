@@ -85,9 +85,10 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
     ''' it (Confirmar_Recebimento), shares it among them (Ratear_Valores) and writes, in one save, each account's
     ''' interest, fine, discount and what was paid of it (settled when paid in full; when paid in part, settled for
     ''' that part with a new open account of the rest, related to it), the settlement with its cheques, card slips
-    ''' and installments, and the new open accounts those make (described by the settlement's Descricao_Contas and
-    ''' credited to its sellers when it has them). The accounts settled keep the settlement's Ordem
-    ''' (Ordem_Formas_Recebimento_Pagamento), the accounts it made keep it as their origin. Abrir_Modal_Senha is the screen's concern (the
+    ''' and installments, the new open accounts those make (described by the settlement's Descricao_Contas and
+    ''' credited to its sellers when it has them) and what it takes and gives besides (Gravar_Lancamentos: credit used,
+    ''' change kept as credit, tab and bank amounts). The accounts settled keep the settlement's Ordem
+    ''' (Ordem_Formas_Recebimento_Pagamento), the accounts and entries it made keep it as their origin. Abrir_Modal_Senha is the screen's concern (the
     ''' password is asked before calling). True when something was settled.
     ''' </summary>
     Public Overridable Function Receber(clientes_Select As IEnumerable, Optional Abrir_Modal_Senha As Boolean = False) As Task(Of Boolean)
@@ -105,80 +106,70 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
         Dim Recebeu = False
 
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
-            Dim Contas = Contexto.Set(Of Financeiro_Contas)()
-            Dim Primeira As Financeiro_Contas = Nothing
-            Dim Liquidadas As New List(Of Financeiro_Contas)
-            Dim Restantes As New List(Of Financeiro_Contas)
-            For Each Info In Formas.Lista_Informacoes_Contas.Where(Function(I) I.Ordem_Conta <> 0 AndAlso I.Valor_Recebido > 0)
-                Dim Ordem_Conta = Info.Ordem_Conta
-                Dim Conta = Contas.Where(Function(C) C.Ordem = Ordem_Conta).FirstOrDefault()
-                If Conta Is Nothing Then Continue For
-                If Primeira Is Nothing Then Primeira = Conta
-                Conta.Valor_Juros = Info.Valor_Juros
-                Conta.Valor_Multa = Info.Valor_Multa
-                Conta.Valor_Desconto = Info.Valor_Desconto
-                Conta.Valor_Total_Cobrado = Info.Valor_Recebido
-                Conta.Valor_Pago += Info.Valor_Recebido
-                Conta.Data_Pagamento = Data
-                Conta.Ordem_Caixa = Formas.Linha.Ordem_Caixa
-                Conta.Situacao = Efetivada
-                Liquidadas.Add(Conta)
-                If Info.Valor_Restante > 0 Then
-                    Restantes.Add(New Financeiro_Contas With {
-                        .Pagar_Receber = Conta.Pagar_Receber, .Tipo = Conta.Tipo, .Tipo_Conta = Conta.Tipo_Conta, .Descricao = Conta.Descricao,
-                        .Ordem_Cli_For = Conta.Ordem_Cli_For, .Ordem_Filial = Conta.Ordem_Filial, .Ordem_Plano_Contas3 = Conta.Ordem_Plano_Contas3,
-                        .Ordem_Centro_Custo = Conta.Ordem_Centro_Custo, .Ordem_Pai = Conta.Ordem_Pai, .Ordem_Financeiro_Relacao = Conta.Ordem,
-                        .Data_Emissao = Data, .Data_Vencimento = If(Conta.Data_Vencimento, Data), .Valor_Base = Info.Valor_Restante,
-                        .Valor_Total = Info.Valor_Restante, .Situacao = Aberto, .Tela_Origem = Tela_Origem.ToString()})
-                    Contas.Add(Restantes.Last())
+            Using Transacao = Contexto.Database.BeginTransaction()
+                Dim Contas = Contexto.Set(Of Financeiro_Contas)()
+                Dim Primeira As Financeiro_Contas = Nothing
+                Dim Liquidadas As New List(Of Financeiro_Contas)
+                Dim Restantes As New List(Of Financeiro_Contas)
+                For Each Info In Formas.Lista_Informacoes_Contas.Where(Function(I) I.Ordem_Conta <> 0 AndAlso I.Valor_Recebido > 0)
+                    Dim Ordem_Conta = Info.Ordem_Conta
+                    Dim Conta = Contas.Where(Function(C) C.Ordem = Ordem_Conta).FirstOrDefault()
+                    If Conta Is Nothing Then Continue For
+                    If Primeira Is Nothing Then Primeira = Conta
+                    Conta.Valor_Juros = Info.Valor_Juros
+                    Conta.Valor_Multa = Info.Valor_Multa
+                    Conta.Valor_Desconto = Info.Valor_Desconto
+                    Conta.Valor_Total_Cobrado = Info.Valor_Recebido
+                    Conta.Valor_Pago += Info.Valor_Recebido
+                    Conta.Data_Pagamento = Data
+                    Conta.Ordem_Caixa = Formas.Linha.Ordem_Caixa
+                    Conta.Situacao = Efetivada
+                    Liquidadas.Add(Conta)
+                    If Info.Valor_Restante > 0 Then
+                        Restantes.Add(New Financeiro_Contas With {
+                            .Pagar_Receber = Conta.Pagar_Receber, .Tipo = Conta.Tipo, .Tipo_Conta = Conta.Tipo_Conta, .Descricao = Conta.Descricao,
+                            .Ordem_Cli_For = Conta.Ordem_Cli_For, .Ordem_Filial = Conta.Ordem_Filial, .Ordem_Plano_Contas3 = Conta.Ordem_Plano_Contas3,
+                            .Ordem_Centro_Custo = Conta.Ordem_Centro_Custo, .Ordem_Pai = Conta.Ordem_Pai, .Ordem_Financeiro_Relacao = Conta.Ordem,
+                            .Data_Emissao = Data, .Data_Vencimento = If(Conta.Data_Vencimento, Data), .Valor_Base = Info.Valor_Restante,
+                            .Valor_Total = Info.Valor_Restante, .Situacao = Aberto, .Tela_Origem = Tela_Origem.ToString()})
+                        Contas.Add(Restantes.Last())
+                    End If
+                    Recebeu = True
+                Next
+                If Not Recebeu Then Return False
+
+                Dim Registro = Formas.Linha
+                Dim Cliente = If(Registro.Ordem_Cli_For <> 0, Registro.Ordem_Cli_For, Primeira.Ordem_Cli_For)
+                Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Add(Registro)
+                Contexto.SaveChanges()
+                Formas.Gravar_Lancamentos(Contexto, Cliente, Primeira.Ordem_Filial, Data, If(Formas.Descricao_Contas, Primeira.Descricao))
+                For Each Conta In Liquidadas
+                    Conta.Ordem_Formas_Recebimento_Pagamento = Registro.Ordem
+                Next
+                For Each Conta In Restantes
+                    Conta.Ordem_Formas_Recebimento_Pagamento_Origem = Registro.Ordem
+                Next
+                Repassar_Cheques_E_Lancamentos(Formas, Contas, Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)(), Registro.Ordem, Primeira.Ordem_Cli_For, Data)
+
+                Dim Formas_Contas = Formas.Controlador_Cheques.Lista_Formas_Contas.Concat(Formas.Controlador_Cartoes.Lista_Formas_Contas).
+                                    Concat(Formas.Controlador_Parcelamento.Lista_Formas_Contas).ToList()
+                For Each Forma In Formas_Contas
+                    Forma.Ordem_Formas_Recebimento_Pagamento = Registro.Ordem
+                    If Forma.Ordem_Cli_For = 0 Then Forma.Ordem_Cli_For = Registro.Ordem_Cli_For
+                    Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)().Add(Forma)
+                    Dim Conta = Formas.Conta_Da_Forma(Forma, Classe_Financeiro_Contas_Filtros_v2.Codigo(Formas.Tipo_Recebimento_Pagamento), Primeira.Descricao, Forma.Ordem_Cli_For, Primeira.Ordem_Filial,
+                                                      Primeira.Ordem_Plano_Contas3, Primeira.Ordem_Vendedor1, Primeira.Ordem_Vendedor2, Data, Tela_Origem)
+                    Conta.Ordem_Financeiro_Relacao = Primeira.Ordem
+                    Contas.Add(Conta)
+                Next
+                Dim Conta_Paga = Formas.Controlador_Conta_Paga_Cartao.Gerar_Conta(Primeira.Ordem_Filial, Registro.Ordem_Caixa, Data, Tela_Origem)
+                If Conta_Paga IsNot Nothing Then
+                    Conta_Paga.Ordem_Formas_Recebimento_Pagamento_Origem = Registro.Ordem
+                    Contas.Add(Conta_Paga)
                 End If
-                Recebeu = True
-            Next
-            If Not Recebeu Then Return False
-
-            Dim Registro = Formas.Linha
-            Dim Cliente = If(Registro.Ordem_Cli_For <> 0, Registro.Ordem_Cli_For, Primeira.Ordem_Cli_For)
-            Dim Descricao = If(Formas.Descricao_Contas, Primeira.Descricao)
-            Dim Credito = Retirar_Credito_Usado(Formas, Contas, Contexto.Set(Of View_Financeiro_Credito)(), Cliente, Primeira.Ordem_Filial, Data, Descricao)
-            If Credito IsNot Nothing Then Contexto.Set(Of View_Financeiro_Credito)().Add(Credito)
-            Dim Credito_Troco = Troco_Em_Credito(Formas, Cliente, Primeira.Ordem_Filial, Data, Descricao)
-            If Credito_Troco IsNot Nothing Then Contas.Add(Credito_Troco)
-            Dim Caderno = Lancamento_Conta_Caderno(Formas, Cliente, Primeira.Ordem_Filial, Data, Descricao)
-            If Caderno IsNot Nothing Then Contexto.Set(Of View_Financeiro_Contas_Busca_Conta_Caderno)().Add(Caderno)
-            Dim Bancario = Lancamento_Bancario(Formas, Cliente, Primeira.Ordem_Filial, Data, Descricao, Tela_Origem)
-            If Bancario IsNot Nothing Then Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)().Add(Bancario)
-            Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Add(Registro)
-            Contexto.SaveChanges()
-            If Credito_Troco IsNot Nothing Then
-                Contexto.Set(Of View_Financeiro_Credito)().Add(New View_Financeiro_Credito With {
-                    .Ordem_Filial = Credito_Troco.Ordem_Filial, .Ordem_Cli_For = Cliente, .Ordem_Financeiro_Contas = Credito_Troco.Ordem, .Data = Data,
-                    .Valor = Credito_Troco.Valor_Total, .Descricao = Descricao, .Acao = CInt(Credito_Fornecedor_Acao_Valor_Movimentado.Pagamento_Cliente_Para_Empresa).ToString()})
-            End If
-            For Each Conta In Liquidadas
-                Conta.Ordem_Formas_Recebimento_Pagamento = Registro.Ordem
-            Next
-            For Each Conta In Restantes
-                Conta.Ordem_Formas_Recebimento_Pagamento_Origem = Registro.Ordem
-            Next
-            Repassar_Cheques_E_Lancamentos(Formas, Contas, Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)(), Registro.Ordem, Primeira.Ordem_Cli_For, Data)
-
-            Dim Formas_Contas = Formas.Controlador_Cheques.Lista_Formas_Contas.Concat(Formas.Controlador_Cartoes.Lista_Formas_Contas).
-                                Concat(Formas.Controlador_Parcelamento.Lista_Formas_Contas).ToList()
-            For Each Forma In Formas_Contas
-                Forma.Ordem_Formas_Recebimento_Pagamento = Registro.Ordem
-                If Forma.Ordem_Cli_For = 0 Then Forma.Ordem_Cli_For = Registro.Ordem_Cli_For
-                Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)().Add(Forma)
-                Dim Conta = Formas.Conta_Da_Forma(Forma, Classe_Financeiro_Contas_Filtros_v2.Codigo(Formas.Tipo_Recebimento_Pagamento), Primeira.Descricao, Forma.Ordem_Cli_For, Primeira.Ordem_Filial,
-                                                  Primeira.Ordem_Plano_Contas3, Primeira.Ordem_Vendedor1, Primeira.Ordem_Vendedor2, Data, Tela_Origem)
-                Conta.Ordem_Financeiro_Relacao = Primeira.Ordem
-                Contas.Add(Conta)
-            Next
-            Dim Conta_Paga = Formas.Controlador_Conta_Paga_Cartao.Gerar_Conta(Primeira.Ordem_Filial, Registro.Ordem_Caixa, Data, Tela_Origem)
-            If Conta_Paga IsNot Nothing Then
-                Conta_Paga.Ordem_Formas_Recebimento_Pagamento_Origem = Registro.Ordem
-                Contas.Add(Conta_Paga)
-            End If
-            Contexto.SaveChanges()
+                Contexto.SaveChanges()
+                Transacao.Commit()
+            End Using
         End Using
         Return True
     End Function
@@ -186,7 +177,8 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
     ''' <summary>
     ''' What a settlement takes in besides its forms: the customers' cheques passed on (Lista_Cheques_Cliente) leave as
     ''' paid by the settlement Ordem_Registro on Data, and the unidentified bank entries it took
-    ''' (Lista_Lancamentos_Nao_Identificados) become the customer's Ordem_Cli_For, so neither is offered again.
+    ''' (Lista_Lancamentos_Nao_Identificados) become the customer's Ordem_Cli_For, taken in by the settlement, so neither is
+    ''' offered again (undoing the settlement reopens the cheques and leaves the entries unidentified again).
     ''' </summary>
     Public Shared Sub Repassar_Cheques_E_Lancamentos(Formas As Classe_Formas_Recebimento_Pagamento_v2, Contas As IQueryable(Of Financeiro_Contas),
                                                      Lancamentos As IQueryable(Of Financeiro_Contas_Bancarias_Lancamentos), Ordem_Registro As Integer,
@@ -202,55 +194,79 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
         Dim Entradas = Formas.Lista_Lancamentos_Nao_Identificados.Select(Function(L) L.Ordem).ToList()
         For Each Lancamento In Lancamentos.Where(Function(L) Entradas.Contains(L.Ordem)).ToList()
             Lancamento.Ordem_Cli_For = Ordem_Cli_For
+            Lancamento.Ordem_Formas_Recebimento_Pagamento = Ordem_Registro
         Next
     End Sub
 
     ''' <summary>
-    ''' The customer's credit the settlement used (Linha.Credito_Valor) taken off his open credit as a credit given back
-    ''' takes it (Classe_Financeiro_Credito_Lancamento.Retirar_Credito on the open credit accounts of Ordem_Cli_For, which
-    ''' raises Campo_Incorreto when the credit open is less): the credit entry of it, Nothing when no credit was used.
+    ''' The credit the settlement used (Linha.Credito_Valor) taken off the open credit of Ordem_Cli_For as a credit given back
+    ''' takes it (Classe_Financeiro_Credito_Lancamento.Retirar_Credito on the open credit accounts, which raises
+    ''' Campo_Incorreto when the credit open is less): the customer's credit with the company, or in a payment the
+    ''' company's credit with the supplier (Formas.Tipo_Credito). One credit entry of the part taken from each account,
+    ''' none when no credit was used.
     ''' </summary>
     Public Shared Function Retirar_Credito_Usado(Formas As Classe_Formas_Recebimento_Pagamento_v2, Contas As IQueryable(Of Financeiro_Contas),
                                                  Entradas As IQueryable(Of View_Financeiro_Credito), Ordem_Cli_For As Integer, Ordem_Filial As Integer,
-                                                 Data As Date, Descricao As String) As View_Financeiro_Credito
+                                                 Data As Date, Descricao As String) As List(Of View_Financeiro_Credito)
         Dim Valor = Formas.Linha.Credito_Valor
-        If Valor <= 0 Then Return Nothing
-        Dim Primeira = Classe_Financeiro_Credito_Lancamento.Retirar_Credito(Classe_Financeiro_Credito_Lancamento.Contas_Credito_Abertas(Contas, Entradas, Ordem_Cli_For), Valor, Data)
-        Return New View_Financeiro_Credito With {
-            .Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Ordem_Cli_For, .Ordem_Financeiro_Contas = Primeira.Ordem, .Data = Data, .Valor = Valor,
-            .Descricao = Descricao, .Acao = CInt(Credito_Fornecedor_Acao_Valor_Movimentado.Retirada_Empresa_Para_Cliente).ToString()}
+        If Valor <= 0 Then Return New List(Of View_Financeiro_Credito)
+        Dim Abertas = Classe_Financeiro_Credito_Lancamento.Contas_Credito_Abertas(Contas, Entradas, Ordem_Cli_For, Formas.Tipo_Credito)
+        Dim Antes = Abertas.Select(Function(C) C.Valor_Pago).ToList()
+        Classe_Financeiro_Credito_Lancamento.Retirar_Credito(Abertas, Valor, Data)
+        Return Abertas.Select(Function(C, I) New View_Financeiro_Credito With {
+            .Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Ordem_Cli_For, .Ordem_Financeiro_Contas = C.Ordem, .Data = Data, .Valor = C.Valor_Pago - Antes(I),
+            .Descricao = Descricao, .Acao = CInt(Credito_Fornecedor_Acao_Valor_Movimentado.Retirada_Empresa_Para_Cliente).ToString()}).Where(Function(E) E.Valor <> 0).ToList()
     End Function
 
     ''' <summary>
-    ''' The change of a receipt the customer keeps as credit (Transforma_Troco_Em_Credito) instead of taking it: it is no
-    ''' longer change paid out (Linha.Troco, which the register counts as money gone) and becomes the customer's credit,
-    ''' the open payable of its value to Ordem_Cli_For a credit left by the customer makes (Classe_Financeiro_Credito_Lancamento),
-    ''' under the change's account of the settings (Detalhe_Plano_Contas3_Troco). Nothing when no change is kept.
+    ''' The change the customer/supplier keeps as credit (Transforma_Troco_Em_Credito) instead of taking it: it is no
+    ''' longer change paid out (Linha.Troco, which the register counts as money gone) and becomes credit under the
+    ''' change's account of the settings (Detalhe_Plano_Contas3_Troco): in a receipt the customer's credit, the open
+    ''' payable to Ordem_Cli_For a credit left by the customer makes (Classe_Financeiro_Credito_Lancamento); in a payment
+    ''' the mirror, the company's credit with the supplier, an open receivable from him. Nothing when no change is kept.
     ''' </summary>
     Public Shared Function Troco_Em_Credito(Formas As Classe_Formas_Recebimento_Pagamento_v2, Ordem_Cli_For As Integer, Ordem_Filial As Integer,
                                             Data As Date, Descricao As String) As Financeiro_Contas
         Dim Troco = Formas.Linha.Troco
-        If Not Formas.Transforma_Troco_Em_Credito OrElse Troco <= 0 OrElse Formas.Tipo_Recebimento_Pagamento <> Pagar_Receber.Receber Then Return Nothing
+        If Not Formas.Transforma_Troco_Em_Credito OrElse Troco <= 0 Then Return Nothing
         Formas.Linha.Troco = 0
-        Return New Financeiro_Contas With {
-            .Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Pagar), .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto),
-            .Tela_Origem = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_De_Origem.Financeiro_Credito_Cliente), .Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Ordem_Cli_For,
-            .Ordem_Plano_Contas3 = CInt(Val(If(Formas.Configuracoes.Detalhe_Plano_Contas3_Troco.Valor_Salvar, 0))), .Data_Emissao = Data, .Data_Vencimento = Data,
-            .Descricao = Descricao, .Valor_Base = Troco, .Valor_Total = Troco}
+        Return Conta_Credito(Formas, Troco, CInt(Val(If(Formas.Configuracoes.Detalhe_Plano_Contas3_Troco.Valor_Salvar, 0))), Ordem_Cli_For, Ordem_Filial, Data, Descricao)
     End Function
 
     ''' <summary>
-    ''' The settlement's tab-account amount (Conta_Caderno_Valor) put on the tab account of the customer Ordem_Cli_For to
-    ''' be paid later: an open purchase entry of the value, checked and filled as the tab entries are
-    ''' (Classe_Financeiro_Conta_Caderno_v2.Preencher_Linha). Receipts only; Nothing when the tab account was not used.
+    ''' The customer's credit a simple exchange gives when the goods he gives back are worth more than what he pays
+    ''' (Credito_Troca): an open credit account of that value, as the change kept as credit, under the exchange's account
+    ''' (Ordem_Plano_Contas3_Troca). Nothing when the goods do not pass the total.
+    ''' </summary>
+    Public Shared Function Credito_Da_Troca(Formas As Classe_Formas_Recebimento_Pagamento_v2, Ordem_Cli_For As Integer, Ordem_Filial As Integer,
+                                            Data As Date, Descricao As String) As Financeiro_Contas
+        If Formas.Credito_Troca <= 0 Then Return Nothing
+        Return Conta_Credito(Formas, Formas.Credito_Troca, Formas.Ordem_Plano_Contas3_Troca, Ordem_Cli_For, Ordem_Filial, Data, Descricao)
+    End Function
+
+    ''' <summary>An open credit account of Valor: payable to the customer of a receipt, receivable from the supplier of a payment.</summary>
+    Private Shared Function Conta_Credito(Formas As Classe_Formas_Recebimento_Pagamento_v2, Valor As Decimal, Ordem_Plano_Contas3 As Integer, Ordem_Cli_For As Integer,
+                                          Ordem_Filial As Integer, Data As Date, Descricao As String) As Financeiro_Contas
+        Return New Financeiro_Contas With {
+            .Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(If(Formas.Tipo_Recebimento_Pagamento = Pagar_Receber.Pagar, Pagar_Receber.Receber, Pagar_Receber.Pagar)),
+            .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto),
+            .Tela_Origem = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_De_Origem.Financeiro_Credito_Cliente), .Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Ordem_Cli_For,
+            .Ordem_Plano_Contas3 = Ordem_Plano_Contas3, .Data_Emissao = Data, .Data_Vencimento = Data, .Descricao = Descricao, .Valor_Base = Valor, .Valor_Total = Valor}
+    End Function
+
+    ''' <summary>
+    ''' The settlement's tab-account amount (Conta_Caderno_Valor) put on the tab account of Ordem_Cli_For to be settled
+    ''' later, an open entry of the value checked and filled as the tab entries are (Classe_Financeiro_Conta_Caderno_v2.Preencher_Linha):
+    ''' in a receipt a purchase (Saida) the customer owes, in a payment the mirror, a return (Entrada) the company owes the
+    ''' supplier. Nothing when the tab account was not used.
     ''' </summary>
     Public Shared Function Lancamento_Conta_Caderno(Formas As Classe_Formas_Recebimento_Pagamento_v2, Ordem_Cli_For As Integer, Ordem_Filial As Integer,
                                                     Data As Date, Descricao As String) As View_Financeiro_Contas_Busca_Conta_Caderno
-        If Formas.Linha.Conta_Caderno_Valor <= 0 OrElse Formas.Tipo_Recebimento_Pagamento <> Pagar_Receber.Receber Then Return Nothing
+        If Formas.Linha.Conta_Caderno_Valor <= 0 Then Return Nothing
         Dim Lancamento As New View_Financeiro_Contas_Busca_Conta_Caderno With {
             .Data_Emissao = Data, .Descricao = Descricao, .Valor_Base = Formas.Linha.Conta_Caderno_Valor, .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)}
         Classe_Financeiro_Conta_Caderno_v2.Preencher_Linha(Lancamento, Ordem_Filial, Ordem_Cli_For, Formas.Ordem_Vendedor1, Formas.Ordem_Vendedor2, 0, Nothing, 0, 0, 0, Nothing,
-                                                           S9_Ambiente.Enumerador.Tipo_Operacao.Saida)
+                                                           If(Formas.Tipo_Recebimento_Pagamento = Pagar_Receber.Pagar, S9_Ambiente.Enumerador.Tipo_Operacao.Entrada, S9_Ambiente.Enumerador.Tipo_Operacao.Saida))
         Return Lancamento
     End Function
 

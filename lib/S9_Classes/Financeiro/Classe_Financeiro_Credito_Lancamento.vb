@@ -70,9 +70,13 @@ Public Class Classe_Financeiro_Credito_Lancamento
             OrderByDescending(Function(V) V.Data).ThenByDescending(Function(V) V.Ordem)
     End Function
 
-    ''' <summary>The open credit accounts of the customer Ordem_Cli_For, oldest first.</summary>
-    Public Shared Function Contas_Credito_Abertas(Contas As IQueryable(Of Financeiro_Contas), Entradas As IQueryable(Of View_Financeiro_Credito), Ordem_Cli_For As Integer) As List(Of Financeiro_Contas)
-        Dim Pagar = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Pagar)
+    ''' <summary>
+    ''' The open credit accounts of the customer Ordem_Cli_For, oldest first: payables (his credit with the company), or
+    ''' receivables with Tipo Receber (the company's credit with the supplier).
+    ''' </summary>
+    Public Shared Function Contas_Credito_Abertas(Contas As IQueryable(Of Financeiro_Contas), Entradas As IQueryable(Of View_Financeiro_Credito), Ordem_Cli_For As Integer,
+                                                  Optional Tipo As Pagar_Receber = Pagar_Receber.Pagar) As List(Of Financeiro_Contas)
+        Dim Pagar = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipo)
         Dim Aberto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
         Return (From V In Entradas Join C In Contas On V.Ordem_Financeiro_Contas Equals C.Ordem
                 Where V.Ordem_Cli_For = Ordem_Cli_For AndAlso C.Situacao = Aberto AndAlso C.Pagar_Receber = Pagar

@@ -88,6 +88,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
                    Optional Lista_Informacoes_Contas As ObservableCollection(Of Informacoes_Contas_Recebimento_Pagamento) = Nothing)
         Tipo_Recebimento_Pagamento = Tipo_RecPag
         Me.Tela_Origem = Tela_Origem
+        Credito_Empresa_Com_Fornecedor = Tipo_RecPag = Pagar_Receber.Pagar
         Configuracoes = New Classe_Financeiro_Contas_Configuracoes_v2(Tipo_RecPag, Tela_Origem)
         ' Without a database there are no stored settings: the defaults hold.
         If Not String.IsNullOrWhiteSpace(Conexao) Then Configuracoes.Carregar_Configuracoes_Anteriores()
@@ -159,9 +160,17 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
 
     ''' <summary>
     ''' Whose credit Saldo_Credito_Cli_For is: the company's credit with the supplier (True) or the customer's credit
-    ''' with the company (False).
+    ''' with the company (False); a payment's is the company's, a receipt's the customer's, unless the screen says otherwise
+    ''' (Instanciar_Controlador_Credito).
     ''' </summary>
     Public Property Credito_Empresa_Com_Fornecedor As Boolean
+    ''' <summary>The kind of the accounts that hold the credit the settlement uses: receivable for the company's credit with a supplier, else payable.</summary>
+    Public ReadOnly Property Tipo_Credito As Pagar_Receber
+        Get
+            Return If(Credito_Empresa_Com_Fornecedor, Pagar_Receber.Receber, Pagar_Receber.Pagar)
+        End Get
+    End Property
+
     ''' <summary>The open credit of the customer/supplier of the settlement (read by Carrega_Informacoes_Credito_Cli_For).</summary>
     Public Property Saldo_Credito_Cli_For As Decimal
 
@@ -175,19 +184,15 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     ''' <summary>
     ''' Reads the open credit of the customer/supplier chosen (Detalhe_Cli_For): the open accounts its credit entries
     ''' made (View_Financeiro_Credito), payable by the company for a customer's credit, receivable for the company's
-    ''' credit with a supplier, less what was used of them.
+    ''' credit with a supplier, less what was used of them (each account once, however many entries name it).
     ''' </summary>
     Public Sub Carrega_Informacoes_Credito_Cli_For()
         Dim Cli_For = If(Detalhe_Cli_For.Valor_Salvar Is Nothing OrElse Not IsNumeric(Detalhe_Cli_For.Valor_Salvar), 0, CInt(Detalhe_Cli_For.Valor_Salvar))
         Saldo_Credito_Cli_For = 0
         If Cli_For <> 0 Then
-            Dim Tipo = Classe_Financeiro_Contas_Filtros_v2.Codigo(If(Credito_Empresa_Com_Fornecedor, Pagar_Receber.Receber, Pagar_Receber.Pagar))
-            Dim Aberto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
             Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
-                Saldo_Credito_Cli_For = If((From V In Contexto.Set(Of View_Financeiro_Credito)()
-                                            Join C In Contexto.Set(Of Financeiro_Contas)() On V.Ordem_Financeiro_Contas Equals C.Ordem
-                                            Where V.Ordem_Cli_For = Cli_For AndAlso C.Situacao = Aberto AndAlso C.Pagar_Receber = Tipo
-                                            Select CType(C.Valor_Total - C.Valor_Pago, Decimal?)).Sum(), 0D)
+                Saldo_Credito_Cli_For = Classe_Financeiro_Credito_Lancamento.Contas_Credito_Abertas(Contexto.Set(Of Financeiro_Contas)(), Contexto.Set(Of View_Financeiro_Credito)(), Cli_For,
+                                                                                                     Tipo_Credito).Sum(Function(C) C.Valor_Total - C.Valor_Pago)
             End Using
         End If
         Envia_Propriedade_Alterada("Saldo_Credito_Cli_For")
@@ -345,10 +350,36 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
         End Get
     End Property
 
+    Private _Valor_Produtos_Trocados As Decimal
+
+    ''' <summary>
+    ''' The value of the goods the customer gives back in the movement's simple exchange (its returns written with it):
+    ''' they pay as money does; what they are worth above the total becomes the customer's credit (Credito_Troca).
+    ''' </summary>
+    Public Property Valor_Produtos_Trocados As Decimal
+        Get
+            Return _Valor_Produtos_Trocados
+        End Get
+        Set(value As Decimal)
+            _Valor_Produtos_Trocados = value
+            Avisar_Totais("Valor_Produtos_Trocados")
+        End Set
+    End Property
+
+    ''' <summary>The chart of accounts (Plano_Contas3) the exchange's credit goes to (the sale screen's exchange account).</summary>
+    Public Property Ordem_Plano_Contas3_Troca As Integer
+
+    ''' <summary>What the goods given back in the exchange are worth above what is to be paid: the customer's credit, not change.</summary>
+    Public ReadOnly Property Credito_Troca As Decimal
+        Get
+            Return Math.Max(_Valor_Produtos_Trocados - Total_Geral, 0D)
+        End Get
+    End Property
+
     ''' <summary>Everything paid so far, in every form.</summary>
     Public ReadOnly Property Valor_Pago_Recebido_Calculado As Decimal
         Get
-            Return _Linha.Dinheiro_Valor + _Linha.Conta_Caderno_Valor + _Linha.Credito_Valor + _Linha.Vale_Valor + _Linha.Conta_Bancaria_Valor +
+            Return _Linha.Dinheiro_Valor + _Linha.Conta_Caderno_Valor + _Linha.Credito_Valor + _Linha.Vale_Valor + _Linha.Conta_Bancaria_Valor + _Valor_Produtos_Trocados +
                    Controlador_Cheques.Total + Controlador_Cartoes.Total + Controlador_Parcelamento.Total +
                    Lista_Cheques_Cliente.Sum(Function(C) C.Valor_Total) + Lista_Lancamentos_Nao_Identificados.Sum(Function(C) C.Valor_Total)
         End Get
@@ -361,16 +392,16 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
         End Get
     End Property
 
-    ''' <summary>What was paid above the total (never below zero).</summary>
+    ''' <summary>What was paid above the total (never below zero), the exchange's credit left out.</summary>
     Public ReadOnly Property Troco As Decimal
         Get
-            Return Math.Max(Valor_Pago_Recebido_Calculado - Total_Geral, 0D)
+            Return Math.Max(Valor_Pago_Recebido_Calculado - Total_Geral - Credito_Troca, 0D)
         End Get
     End Property
 
     Private Sub Avisar_Totais(Optional Propriedade As String = Nothing)
         If Propriedade IsNot Nothing Then Envia_Propriedade_Alterada(Propriedade)
-        For Each Nome In {"Total_Contas", "Total_Geral", "Valor_Pago_Recebido_Calculado", "Valor_Faltante", "Troco", "Qtde_Cli_For_Contas"}
+        For Each Nome In {"Total_Contas", "Total_Geral", "Valor_Pago_Recebido_Calculado", "Valor_Faltante", "Troco", "Credito_Troca", "Qtde_Cli_For_Contas"}
             Envia_Propriedade_Alterada(Nome)
         Next
     End Sub
@@ -621,45 +652,146 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     ''' Writes the settlement as it stands (its figures closed by Confirmar_Recebimento without the checks) with its
     ''' cheques, card slips and installments. A movement's settlement carries the movement in Linha.Ordem_Movimento;
     ''' its forms then become the movement's open accounts (Gerar_Contas_Movimento), the chart of accounts the
-    ''' movement's operation holds (else the one chosen, Detalhe_Plano_Contas3) theirs; not while Gerar_Contas is off
-    ''' (a movement whose financial part is not effected, such as a quote).
+    ''' movement's operation holds (else the one chosen, Detalhe_Plano_Contas3) theirs, and what it takes and gives
+    ''' besides its forms is written with it (Gravar_Lancamentos: credit, the exchange's credit, tab and bank amounts);
+    ''' not while Gerar_Contas is off (a movement whose financial part is not effected, such as a quote). All in one
+    ''' transaction.
     ''' </summary>
     Public Sub Gravar_Linha(Optional Gerar_Contas As Boolean = True)
         Confirmar_Recebimento(False)
         Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
-            If _Linha.Ordem = 0 Then
-                Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Add(_Linha)
-            Else
-                Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Attach(_Linha)
-                Contexto.Entry(_Linha).State = Data.Entity.EntityState.Modified
-            End If
-            Contexto.SaveChanges()
-            Dim Registro = _Linha.Ordem
-            Dim Formas = Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)()
-            Formas.RemoveRange(Formas.Where(Function(F) F.Ordem_Formas_Recebimento_Pagamento = Registro).ToList())
-            For Each Forma In Controlador_Cheques.Lista_Formas_Contas.Concat(Controlador_Cartoes.Lista_Formas_Contas).Concat(Controlador_Parcelamento.Lista_Formas_Contas)
-                Formas.Add(New Financeiro_Formas_Recebimento_Pagamento_Contas_v2 With {
-                    .Ordem_Formas_Recebimento_Pagamento = Registro, .Ordem_Cli_For = Forma.Ordem_Cli_For, .Tipo = Forma.Tipo,
-                    .Numero_Parcela = Forma.Numero_Parcela, .Quantidade_Parcelas = Forma.Quantidade_Parcelas, .Data_Vencimento = Forma.Data_Vencimento,
-                    .Valor = Forma.Valor, .Valor_Taxa = Forma.Valor_Taxa, .Ordem_Banco = Forma.Ordem_Banco, .Agencia = Forma.Agencia, .Conta = Forma.Conta,
-                    .Cheque_Numero = Forma.Cheque_Numero, .Cheque_Chave_Unica = Forma.Cheque_Chave_Unica,
-                    .Ordem_Administradora_Cartao = Forma.Ordem_Administradora_Cartao, .Cartao_Numero = Forma.Cartao_Numero,
-                    .Ordem_Conta_Bancaria = Forma.Ordem_Conta_Bancaria, .Conta_Prevista = Forma.Conta_Prevista})
-            Next
-            Contexto.SaveChanges()
-            Dim Ordem_Movimento = _Linha.Ordem_Movimento
-            Dim Movimento_Linha = If(Ordem_Movimento = 0, Nothing, Contexto.Set(Of Movimento)().FirstOrDefault(Function(M) M.Ordem = Ordem_Movimento))
-            If Movimento_Linha IsNot Nothing AndAlso Gerar_Contas Then
-                Dim Operacao = Contexto.Set(Of View_Movimento_Pesquisa)().Where(Function(M) M.Ordem_Movimento = Ordem_Movimento).Select(Function(M) M.Ordem_Operacao).FirstOrDefault()
-                Dim Plano = CInt(Val(If(Contexto.Set(Of Operacoes)().Where(Function(O) O.Ordem = Operacao).Select(Function(O) O.E_Ordem_Plano_Contas3).FirstOrDefault(), "")))
-                Dim Contas = Contexto.Set(Of Financeiro_Contas)()
-                Contas.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).Load()
-                Gerar_Contas_Movimento(Me, Movimento_Linha, If(Plano <> 0, Plano, CInt(Val(If(Detalhe_Plano_Contas3.Valor_Salvar, 0)))), Contas.Local, Sub() Contexto.SaveChanges())
+            Using Transacao = Contexto.Database.BeginTransaction()
+                If _Linha.Ordem = 0 Then
+                    Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Add(_Linha)
+                Else
+                    Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Attach(_Linha)
+                    Contexto.Entry(_Linha).State = Data.Entity.EntityState.Modified
+                End If
                 Contexto.SaveChanges()
-                Ordem_Financeiro = Movimento_Linha.Ordem_Financeiro
-            End If
+                Dim Registro = _Linha.Ordem
+                Dim Formas = Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)()
+                Formas.RemoveRange(Formas.Where(Function(F) F.Ordem_Formas_Recebimento_Pagamento = Registro).ToList())
+                For Each Forma In Controlador_Cheques.Lista_Formas_Contas.Concat(Controlador_Cartoes.Lista_Formas_Contas).Concat(Controlador_Parcelamento.Lista_Formas_Contas)
+                    Formas.Add(New Financeiro_Formas_Recebimento_Pagamento_Contas_v2 With {
+                        .Ordem_Formas_Recebimento_Pagamento = Registro, .Ordem_Cli_For = Forma.Ordem_Cli_For, .Tipo = Forma.Tipo,
+                        .Numero_Parcela = Forma.Numero_Parcela, .Quantidade_Parcelas = Forma.Quantidade_Parcelas, .Data_Vencimento = Forma.Data_Vencimento,
+                        .Valor = Forma.Valor, .Valor_Taxa = Forma.Valor_Taxa, .Ordem_Banco = Forma.Ordem_Banco, .Agencia = Forma.Agencia, .Conta = Forma.Conta,
+                        .Cheque_Numero = Forma.Cheque_Numero, .Cheque_Chave_Unica = Forma.Cheque_Chave_Unica,
+                        .Ordem_Administradora_Cartao = Forma.Ordem_Administradora_Cartao, .Cartao_Numero = Forma.Cartao_Numero,
+                        .Ordem_Conta_Bancaria = Forma.Ordem_Conta_Bancaria, .Conta_Prevista = Forma.Conta_Prevista})
+                Next
+                Contexto.SaveChanges()
+                Dim Ordem_Movimento = _Linha.Ordem_Movimento
+                Dim Movimento_Linha = If(Ordem_Movimento = 0, Nothing, Contexto.Set(Of Movimento)().FirstOrDefault(Function(M) M.Ordem = Ordem_Movimento))
+                If Movimento_Linha IsNot Nothing AndAlso Gerar_Contas Then
+                    Dim Operacao = Contexto.Set(Of View_Movimento_Pesquisa)().Where(Function(M) M.Ordem_Movimento = Ordem_Movimento).Select(Function(M) M.Ordem_Operacao).FirstOrDefault()
+                    Dim Plano = CInt(Val(If(Contexto.Set(Of Operacoes)().Where(Function(O) O.Ordem = Operacao).Select(Function(O) O.E_Ordem_Plano_Contas3).FirstOrDefault(), "")))
+                    Dim Contas = Contexto.Set(Of Financeiro_Contas)()
+                    Contas.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).Load()
+                    Gerar_Contas_Movimento(Me, Movimento_Linha, If(Plano <> 0, Plano, CInt(Val(If(Detalhe_Plano_Contas3.Valor_Salvar, 0)))), Contas.Local, Sub() Contexto.SaveChanges())
+                    Contexto.SaveChanges()
+                    Gravar_Lancamentos(Contexto, If(_Linha.Ordem_Cli_For <> 0, _Linha.Ordem_Cli_For, Movimento_Linha.Ordem_Cli_For), Movimento_Linha.Ordem_Filial, If(_Linha.Data, Date.Today),
+                                       If(Descricao_Contas, "Movimento " & Movimento_Linha.Sequencia))
+                    Ordem_Financeiro = Movimento_Linha.Ordem_Financeiro
+                End If
+                Transacao.Commit()
+            End Using
         End Using
         Ocorreu_Alteracao = False
+    End Sub
+
+    ''' <summary>
+    ''' Writes in Contexto what the settlement (Linha, written: its Ordem ties each of them to it by
+    ''' Ordem_Formas_Recebimento_Pagamento_Origem, so undoing it reverses them) takes and gives besides its forms, for the
+    ''' customer/supplier Ordem_Cli_For of the branch Ordem_Filial on Data: the credit it used taken off the open credit
+    ''' (Retirar_Credito_Usado, one entry per credit account touched), the change kept as credit and the exchange's credit
+    ''' as credit accounts with their entries (Troco_Em_Credito, Credito_Da_Troca), the tab-account and bank-account amounts
+    ''' as entries (Lancamento_Conta_Caderno, Lancamento_Bancario). What an earlier writing of it wrote is reversed first
+    ''' (Desfazer_Lancamentos; the credit accounts it made go with its open accounts).
+    ''' </summary>
+    Public Sub Gravar_Lancamentos(Contexto As S9DbContext, Ordem_Cli_For As Integer, Ordem_Filial As Integer, Data As Date, Descricao As String)
+        Dim Registro = _Linha.Ordem
+        Dim Contas = Contexto.Set(Of Financeiro_Contas)()
+        Dim Creditos = Contexto.Set(Of View_Financeiro_Credito)()
+        Dim Cadernos = Contexto.Set(Of View_Financeiro_Contas_Busca_Conta_Caderno)()
+        Dim Bancarios = Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)()
+        Creditos.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).Load()
+        Cadernos.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).Load()
+        Bancarios.Where(Function(B) B.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).Load()
+        Desfazer_Lancamentos(Registro, Contas, Creditos.Local, Cadernos.Local, Bancarios.Local)
+        Contexto.SaveChanges()
+
+        Dim Usados = Classe_Financeiro_Contas_Manutencao_v2.Retirar_Credito_Usado(Me, Contas, Creditos, Ordem_Cli_For, Ordem_Filial, Data, Descricao)
+        Dim Contas_Credito = {Classe_Financeiro_Contas_Manutencao_v2.Troco_Em_Credito(Me, Ordem_Cli_For, Ordem_Filial, Data, Descricao),
+                              Classe_Financeiro_Contas_Manutencao_v2.Credito_Da_Troca(Me, Ordem_Cli_For, Ordem_Filial, Data, Descricao)}.Where(Function(C) C IsNot Nothing).ToList()
+        Dim Caderno = Classe_Financeiro_Contas_Manutencao_v2.Lancamento_Conta_Caderno(Me, Ordem_Cli_For, Ordem_Filial, Data, Descricao)
+        Dim Bancario = Classe_Financeiro_Contas_Manutencao_v2.Lancamento_Bancario(Me, Ordem_Cli_For, Ordem_Filial, Data, Descricao, Tela_Origem)
+        For Each Conta In Contas_Credito
+            Conta.Ordem_Formas_Recebimento_Pagamento_Origem = Registro
+            Contas.Add(Conta)
+        Next
+        If Caderno IsNot Nothing Then
+            Caderno.Ordem_Formas_Recebimento_Pagamento_Origem = Registro
+            Cadernos.Add(Caderno)
+        End If
+        If Bancario IsNot Nothing Then
+            Bancario.Ordem_Formas_Recebimento_Pagamento_Origem = Registro
+            Bancarios.Add(Bancario)
+        End If
+        Contexto.SaveChanges()
+        For Each Conta In Contas_Credito
+            Usados.Add(New View_Financeiro_Credito With {
+                .Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Ordem_Cli_For, .Ordem_Financeiro_Contas = Conta.Ordem, .Data = Data, .Valor = Conta.Valor_Total,
+                .Descricao = Descricao, .Acao = CInt(Credito_Fornecedor_Acao_Valor_Movimentado.Pagamento_Cliente_Para_Empresa).ToString()})
+        Next
+        For Each Entrada In Usados
+            Entrada.Ordem_Formas_Recebimento_Pagamento_Origem = Registro
+            Creditos.Add(Entrada)
+        Next
+        Contexto.SaveChanges()
+    End Sub
+
+    ''' <summary>
+    ''' Reverses what the settlement Registro wrote besides its forms and the accounts it settled or made: each credit
+    ''' it took (an entry of Retirada_Empresa_Para_Cliente) goes back to the credit account it came from (Contas), open
+    ''' again, and its credit entries, tab-account entries and bank entries (those of Creditos, Cadernos and Bancarios
+    ''' it wrote) are removed; the unidentified bank entries it took in are unidentified again. Raises Campo_Incorreto when
+    ''' its tab entry was paid or its bank entry reconciled since.
+    ''' </summary>
+    Public Shared Sub Desfazer_Lancamentos(Registro As Integer, Contas As IQueryable(Of Financeiro_Contas), Creditos As ICollection(Of View_Financeiro_Credito),
+                                           Cadernos As ICollection(Of View_Financeiro_Contas_Busca_Conta_Caderno), Bancarios As ICollection(Of Financeiro_Contas_Bancarias_Lancamentos))
+        If Registro = 0 Then Exit Sub
+        If Cadernos.Any(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro AndAlso C.Valor_Pago <> 0) Then
+            Throw New Campo_Incorreto("Situação", "O lançamento na conta caderno feito neste recebimento já foi pago; desfaça-o antes.")
+        End If
+        If Bancarios.Any(Function(B) B.Ordem_Formas_Recebimento_Pagamento_Origem = Registro AndAlso B.Consolidado) Then
+            Throw New Campo_Incorreto("Situação", "O lançamento bancário feito neste recebimento já foi conciliado.")
+        End If
+        Dim Retirada = CInt(Credito_Fornecedor_Acao_Valor_Movimentado.Retirada_Empresa_Para_Cliente).ToString()
+        Dim Aberto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
+        For Each Entrada In Creditos.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).ToList()
+            If Entrada.Acao = Retirada Then
+                Dim Ordem_Conta = Entrada.Ordem_Financeiro_Contas
+                Dim Conta = Contas.Where(Function(C) C.Ordem = Ordem_Conta).FirstOrDefault()
+                If Conta IsNot Nothing Then
+                    Conta.Valor_Pago -= Entrada.Valor
+                    Conta.Situacao = Aberto
+                    Conta.Data_Pagamento = Nothing
+                End If
+            End If
+            Creditos.Remove(Entrada)
+        Next
+        For Each Caderno In Cadernos.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).ToList()
+            Cadernos.Remove(Caderno)
+        Next
+        For Each Bancario In Bancarios.Where(Function(B) B.Ordem_Formas_Recebimento_Pagamento_Origem = Registro OrElse B.Ordem_Formas_Recebimento_Pagamento = Registro).ToList()
+            If Bancario.Ordem_Formas_Recebimento_Pagamento_Origem = Registro Then
+                Bancarios.Remove(Bancario)
+            Else
+                Bancario.Ordem_Cli_For = 0
+                Bancario.Ordem_Formas_Recebimento_Pagamento = 0
+            End If
+        Next
     End Sub
 
     ''' <summary>The movement's financial order (Movimento.Ordem_Financeiro) its settlement's accounts were last written under.</summary>

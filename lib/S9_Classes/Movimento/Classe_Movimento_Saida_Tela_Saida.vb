@@ -85,7 +85,10 @@ Public Class Classe_Movimento_Saida_Tela_Saida
         End Get
     End Property
 
-    ''' <summary>Totals each return and the items given back (their value with discount, and quantity).</summary>
+    ''' <summary>
+    ''' Totals each return and the items given back (their value with discount, and quantity); the goods of the returns
+    ''' written with the sale (Entradas_Gravar_Com_Venda) pay for it in its receipt (Valor_Produtos_Trocados).
+    ''' </summary>
     Public Sub Calcular_Valor_Produtos_Trocados()
         For Each Controlador In _Controladores_Entrada
             Controlador.Calcula_Campos_Totalizadores(Nothing)
@@ -93,6 +96,8 @@ Public Class Classe_Movimento_Saida_Tela_Saida
         Dim Totais = Totalizar_Trocados(Lista_Prod_Serv_Devolvidos)
         _Valor_Total_Produtos_Trocados = Totais.Valor
         _Quantidade_Total_Produtos_Trocados = Totais.Quantidade
+        Controlador_Formas_Recebimento_Pagamento.Valor_Produtos_Trocados =
+            Totalizar_Trocados(_Controladores_Entrada.Where(Function(C) C.Confirmado OrElse C.Linha.Ordem <> 0).SelectMany(Function(C) C.Controlador_Itens.Lista_Sem_Excluidos)).Valor
         Envia_Propriedade_Alterada("Valor_Total_Produtos_Trocados")
         Envia_Propriedade_Alterada("Quantidade_Total_Produtos_Trocados")
     End Sub
@@ -134,11 +139,15 @@ Public Class Classe_Movimento_Saida_Tela_Saida
 
     ''' <summary>
     ''' The returns of the exchange written with its sale: those confirmed in the exchange and those written before (one
-    ''' neither confirmed nor written stays out). Once the sale's stock is effected, the products of a return whose
-    ''' operation moves stock count in the stock too, as Efetiva_Estoque effects a movement (Marcar_Estoque_Efetivado).
+    ''' neither confirmed nor written stays out), each keeping the sale (Ordem_Movimento_Troca). Once the sale's stock is
+    ''' effected, the products of a return whose operation moves stock count in the stock too, as Efetiva_Estoque effects a
+    ''' movement (Marcar_Estoque_Efetivado).
     ''' </summary>
     Public Shared Function Entradas_Gravar_Com_Venda(Venda As Movimento, Entradas As IEnumerable(Of Classe_Entrada_Tela_Troca_Simplificada)) As List(Of Classe_Entrada_Tela_Troca_Simplificada)
         Dim Gravar = Entradas.Where(Function(C) C.Confirmado OrElse C.Linha.Ordem <> 0).ToList()
+        For Each Entrada In Gravar
+            Entrada.Linha.Ordem_Movimento_Troca = Venda.Ordem
+        Next
         For Each Entrada In Gravar.Where(Function(C) Venda.Efetivado_Estoque.GetValueOrDefault() AndAlso Not C.Linha.Efetivado_Estoque.GetValueOrDefault() AndAlso
                                              (C.Controlador_Operacoes.Linha Is Nothing OrElse C.Controlador_Operacoes.Linha.Movimenta_Estoque <> 0))
             Marcar_Estoque_Efetivado(Entrada.Linha, Entrada.Controlador_Itens.Lista_Produtos_Sem_Excluidos, True)
@@ -212,7 +221,8 @@ Public Class Classe_Movimento_Saida_Tela_Saida
 #Region "Desefetivar"
     ''' <summary>
     ''' Undoes the sale's effect on stock: its products stop counting in the stock and the sale is
-    ''' written marked as reversed. With Confirmar the screen is asked first (Confirmar_Desefetivacao);
+    ''' written marked as reversed, and so are the returns of its simple exchange (Entradas_Da_Troca): their goods
+    ''' leave the stock again. With Confirmar the screen is asked first (Confirmar_Desefetivacao);
     ''' a sale whose stock is not effected is left as it is.
     ''' </summary>
     Public Async Function Desefetivar_Movimento(Confirmar As Boolean) As Task
@@ -220,7 +230,25 @@ Public Class Classe_Movimento_Saida_Tela_Saida
         If Confirmar AndAlso Not Confirmar_Desefetivar() Then Return
         Dim Desefetivado_Antes = Linha.Desefetivado_Estoque
         Linha.Desefetivado_Estoque = True
-        If Not Await Efetiva_Estoque(True, False) Then Linha.Desefetivado_Estoque = Desefetivado_Antes
+        If Not Await Efetiva_Estoque(True, False) Then
+            Linha.Desefetivado_Estoque = Desefetivado_Antes
+            Return
+        End If
+        Dim Ordens As List(Of Integer)
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Ordens = Entradas_Da_Troca(Linha.Ordem, Contexto.Set(Of Movimento)().AsNoTracking())
+        End Using
+        For Each Ordem In Ordens
+            Dim Entrada As New Classe_Entrada_Tela_Troca_Simplificada
+            If Not Entrada.Acha1(CLng(Ordem)) Then Continue For
+            Entrada.Linha.Desefetivado_Estoque = True
+            Await Entrada.Efetiva_Estoque(True, False)
+        Next
+    End Function
+
+    ''' <summary>The returns of the sale Ordem_Venda's simple exchange whose goods count in the stock (those its undoing undoes).</summary>
+    Public Shared Function Entradas_Da_Troca(Ordem_Venda As Integer, Movimentos As IQueryable(Of Movimento)) As List(Of Integer)
+        Return Movimentos.Where(Function(M) M.Ordem_Movimento_Troca = Ordem_Venda AndAlso Ordem_Venda <> 0 AndAlso M.Efetivado_Estoque.HasValue AndAlso M.Efetivado_Estoque.Value).Select(Function(M) M.Ordem).ToList()
     End Function
 #End Region
 
@@ -245,6 +273,7 @@ Public Class Classe_Movimento_Saida_Tela_Saida
     ''' the service orders imported into it are kept as imported.
     ''' </summary>
     Public Overrides Sub Gravar_Linha()
+        If _Controladores_Entrada.Count > 0 Then Controlador_Formas_Recebimento_Pagamento.Ordem_Plano_Contas3_Troca = Configuracoes_Movimento.PLANO_CONTAS_TROCA_SIMPLIFICADA
         Dim Erro As Exception = Nothing
         Dim Concluiu As Gravacao_ConcluidaEventHandler = Sub(ex) Erro = ex
         AddHandler Gravacao_Concluida, Concluiu
