@@ -36,12 +36,14 @@ Public Class Lancamento_Contas_Testes
     End Sub
 
     <Fact>
-    Public Sub Busca_Das_Contas_Agrupa_Cheques_E_Cartoes_Pelo_Tipo_Para_As_Colunas()
-        ' The accounts entry compares each row's group with the group's code (late-bound) to show the cheque and card columns.
+    Public Sub Busca_Das_Contas_Agrupa_Cheques_Cartoes_E_Titulos_Pelo_Tipo_Para_As_Colunas()
+        ' The accounts entry compares each row's group with the group's code (late-bound) to show the cheque, card and discount columns.
         Dim Grupo = Function(T As Tipos_Conta) New View_Financeiro_Contas_Busca With {.Tipo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(T))}.Tipo_Conta_Grupo
         Assert.Equal(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Tipos_De_Conta_Grupo.Cheque_Proprio_Terceiro), Grupo(Tipos_Conta.Cheque_Pre))
         Assert.Equal(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Tipos_De_Conta_Grupo.Conta_Administradora), Grupo(Tipos_Conta.Cart_o_de_Cr_dito))
-        Assert.Equal(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Tipos_De_Conta_Grupo.Padrao), Grupo(Tipos_Conta.Carne))
+        Assert.Equal(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Tipos_De_Conta_Grupo.Desconto_Em_Cheque), Grupo(Tipos_Conta.Carne))
+        Assert.Equal(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Tipos_De_Conta_Grupo.Desconto_Em_Cheque), Grupo(Tipos_Conta.Boleto))
+        Assert.Equal(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Tipos_De_Conta_Grupo.Padrao), Grupo(Tipos_Conta.Carteira))
     End Sub
 
 End Class

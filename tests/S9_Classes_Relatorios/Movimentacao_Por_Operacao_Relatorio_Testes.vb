@@ -19,20 +19,29 @@ Public Class Movimentacao_Por_Operacao_Relatorio_Testes
         Item("COMPRA", "E", Operacao_Entrada.Compra, "BROCA", 5),
         Item("BONIFICACAO", "E", Nothing, "COLA", 3),
         Item("BRINDE", "S", Nothing, "COLA", 1),
-        Item("VENDA", "S", Operacao_Saida.Venda, "ARAME", 3)}
+        Item("VENDA", "S", Operacao_Saida.Venda, "ARAME", 3),
+        Item("TRANSF. RECEBIDA", "E", Operacao_Entrada.Transferencia, "BROCA", 1),
+        Item("ENTREGA VEF", "S", Operacao_Saida.Entrega_VEF, "COLA", 1)}
 
     <Fact>
     Public Sub Lista_So_As_Operacoes_Dos_Tipos_Marcados_Na_Sua_Direcao()
         Dim Relatorio As New Classe_Movimentacao_Por_Operacao_Relatorio With {.Tipo_Operacao_Saida_Pre_Venda = True, .Tipo_Operacao_Entrada_Outros = True}
         Assert.Equal({"PRE-VENDA", "BONIFICACAO"}, Relatorio.Escolher(Itens).Select(Function(L) L.Operacao))
 
+        ' The boxes of the kinds the screens name only (entry transfer, future delivery) stand for their kinds, not for Outros.
+        Relatorio.Tipo_Operacao_Entrada_Transferencia = True
+        Relatorio.Tipo_Operacao_Saida_Entrega_VEF = True
+        Assert.Equal({"PRE-VENDA", "BONIFICACAO", "TRANSF. RECEBIDA", "ENTREGA VEF"}, Relatorio.Escolher(Itens).Select(Function(L) L.Operacao))
+
+        Relatorio.Tipo_Operacao_Entrada_Transferencia = False
+        Relatorio.Tipo_Operacao_Saida_Entrega_VEF = False
         Relatorio.Tipo_Operacao_Saida_Pre_Venda = False
         Relatorio.Tipo_Operacao_Entrada_Outros = False
         Relatorio.Lista = Relatorio.Escolher(Itens)
         Relatorio.Tipo_Relatorio = Tipo_Relatorios_Contas.Sintetico
         Dim Vendas = Relatorio.Montar_Linhas().Where(Function(L) L.Operacao = "VENDA").Single()
         Assert.Equal({5D, 50D}, {Vendas.Quantidade, Vendas.Valor})
-        Assert.Equal(6, Relatorio.Montar_Linhas().Count)
+        Assert.Equal(8, Relatorio.Montar_Linhas().Count)
     End Sub
 
     <Fact>

@@ -20,6 +20,13 @@ Namespace Enumerador
         Inventario
         Pre_Venda_Consignado
         Clicou_Lupa
+        ' A transfer received from another branch and goods that come in free (the codes the daily finance report's boxes
+        ' name), the cancellation of future-delivery items (the kind the future-delivery settings offer for it) and the
+        ' cancellation of a delivery made.
+        <Enumerador("TRE")> Transferencia
+        <Enumerador("GRE")> Entrada_Gratis
+        <Enumerador("CVE")> Baixa_Entrega
+        <Enumerador("CER")> Baixa_Entrega_Realizada
         ' A purchase order (the purchase screen, the order conversion, the product stock's pending purchase orders).
         Pedido_Compra = Pedido_de_Compra
         Compras = Pedido_de_Compra

@@ -61,6 +61,8 @@ Namespace Enumerador
         Remessas_Consig
         Vendas_Exterior
         Industrializacao
+        ' The delivery of future-delivery items (the kind the future-delivery settings offer for it).
+        <Enumerador("EVF")> Entrega_VEF
         ' A sale (the sale screens, the consignment settings' sale operation, the movement links' sale, the copy's type 0).
         <Enumerador("VND")> Saida_Venda = Venda
         <Enumerador("VND")> MOVIMENTO_VENDA = Venda

@@ -312,7 +312,8 @@ Public Class View_Financeiro_Contas_Busca
 
     ''' <summary>
     ''' The group of the account's kind (Tipo) the accounts entry shows its columns by (a Tipos_De_Conta_Grupo code):
-    ''' cheques, card accounts (of an administrator), else the default group.
+    ''' cheques, card accounts (of an administrator), the titles a bank may discount or hold in custody (slip, invoice and
+    ''' booklet: the discount group, with the booklet, our-number, fee and custody columns), else the default group.
     ''' </summary>
     Public ReadOnly Property Tipo_Conta_Grupo As Integer
         Get
@@ -321,6 +322,8 @@ Public Class View_Financeiro_Contas_Busca
                     Return Tipos_De_Conta_Grupo.Cheque_Proprio_Terceiro
                 Case Tipos_Conta.Cart_o_de_Cr_dito, Tipos_Conta.Cart_o_de_D_bito, Tipos_Conta.Cart_o_de_Conv_nio, Tipos_Conta.Cartoes
                     Return Tipos_De_Conta_Grupo.Conta_Administradora
+                Case Tipos_Conta.Boleto, Tipos_Conta.Duplicata, Tipos_Conta.Carne, Tipos_Conta.Carnê
+                    Return Tipos_De_Conta_Grupo.Desconto_Em_Cheque
             End Select
             Return Tipos_De_Conta_Grupo.Padrao
         End Get

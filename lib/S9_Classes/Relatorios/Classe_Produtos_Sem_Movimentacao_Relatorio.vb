@@ -83,12 +83,17 @@ Public Class Classe_Produtos_Sem_Movimentacao_Relatorio
         {"Operacoes_Saida_Devolucao_Fornecedor", Codigos(Enumerador.Operacao_Saida.Saida_DEVCMP)},
         {"Operacoes_Saida_Reserva_Mercadorias", Codigos(Enumerador.Operacao_Saida.Reserva)},
         {"Operacoes_Saida_VEF", Codigos(Enumerador.Operacao_Saida.Entrega_Futura)},
+        {"Operacoes_Saida_Entrega_VEF", Codigos(Enumerador.Operacao_Saida.Entrega_VEF)},
         {"Operacoes_Saida_Pedido_Venda", Codigos(Enumerador.Operacao_Saida.Pedido_Venda)},
         {"Operacoes_Entrada_Compra", Codigos(Enumerador.Operacao_Entrada.Compra, Enumerador.Operacao_Entrada.Entrada_Compra)},
         {"Operacoes_Entrada_Compra_Produtos_Consignados", Codigos(Enumerador.Operacao_Entrada.Compra_Consignado)},
         {"Operacoes_Entrada_Recebimento_Consignacao", Codigos(Enumerador.Operacao_Entrada.Consignado)},
         {"Operacoes_Entrada_Devolucao_Produtos_Consignados", Codigos(Enumerador.Operacao_Entrada.Devolucao_Consignado, Enumerador.Operacao_Entrada.Devolucao_Consignacao, Enumerador.Operacao_Entrada.Entrada_Devolucao_Consignacao)},
+        {"Operacoes_Entrada_Transferencia", Codigos(Enumerador.Operacao_Entrada.Transferencia)},
         {"Operacoes_Entrada_Ajuste_Estoque", Codigos(Enumerador.Operacao_Entrada.Inventario)},
+        {"Operacoes_Entrada_Gratis", Codigos(Enumerador.Operacao_Entrada.Entrada_Gratis)},
+        {"Operacoes_Entrada_Cancelamento_VEF", Codigos(Enumerador.Operacao_Entrada.Baixa_Entrega)},
+        {"Operacoes_Entrada_Cancelamento_Entrega_Realizada_VEF", Codigos(Enumerador.Operacao_Entrada.Baixa_Entrega_Realizada)},
         {"Operacoes_Entrada_Pedido_Compra", Codigos(Enumerador.Operacao_Entrada.Pedido_de_Compra, Enumerador.Operacao_Entrada.Pedido_Compra)},
         {"Operacoes_Entrada_Devolucao_Cliente", Codigos(Enumerador.Operacao_Entrada.Devolucao_de_Mercadoria_de_Cliente, Enumerador.Operacao_Entrada.Devolucao_Venda)}
 }
