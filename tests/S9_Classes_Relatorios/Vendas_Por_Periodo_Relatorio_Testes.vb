@@ -26,6 +26,27 @@ Public Class Vendas_Por_Periodo_Relatorio_Testes
         Assert.Equal({5D, 50D, 10D}, Linhas.Select(Function(L) L.Valor))
     End Sub
 
+    ''' <summary>The order, grouping, kind and code shown chosen reach the lines: by value, under each product, or one line per period.</summary>
+    <Fact>
+    Public Sub Ordem_Agrupamento_Tipo_E_Codigo_Escolhidos_Montam_As_Linhas()
+        Dim Relatorio As New Classe_Vendas_Por_Periodo_Relatorio With {.Ordem = "Valor"}
+        Relatorio.Adicionar_Datas(New Classe_Vendas_Por_Periodo_Relatorio_Datas With {.Data_Inicial = #1/1/2026#, .Data_Final = #1/31/2026#})
+        Relatorio.Adicionar_Datas(New Classe_Vendas_Por_Periodo_Relatorio_Datas With {.Data_Inicial = #2/1/2026#, .Data_Final = #2/28/2026#})
+        Dim Vendas = {New Movimento With {.Ordem = 1, .Data = #1/10/2026#}, New Movimento With {.Ordem = 2, .Data = #2/10/2026#}}
+        Dim Itens = {Item(1, "A", 1D, 5D), Item(1, "B", 1D, 50D), Item(2, "A", 2D, 10D)}
+        Dim Codigos As New Dictionary(Of String, String) From {{"B", "F-77"}}
+
+        Assert.Equal({"F-77 - Produto B", "A - Produto A", "A - Produto A"}, Relatorio.Totalizar(Vendas, Itens, Codigos).Select(Function(L) L.Produto))
+
+        Relatorio.Agrupamento = "Produto"
+        Relatorio.Ordem = "Nome"
+        Assert.Equal({"A|01/01/2026 a 31/01/2026", "A|01/02/2026 a 28/02/2026", "B|01/01/2026 a 31/01/2026"},
+                     Relatorio.Totalizar(Vendas, Itens).Select(Function(L) L.Codigo & "|" & L.Periodo))
+
+        Relatorio.Tipo = "Sintético"
+        Assert.Equal({55D, 10D}, Relatorio.Totalizar(Vendas, Itens).Select(Function(L) L.Valor))
+    End Sub
+
     <Fact>
     Public Sub Sem_Periodo_Nao_Pesquisa()
         Dim Relatorio As New Classe_Vendas_Por_Periodo_Relatorio

@@ -9,8 +9,10 @@ Imports S9_Utilitarios_Dados
 ''' <summary>
 ''' Report of the accounts to receive (open, Tipo_Relatorio Contas_A_Receber) or received (any other Tipo_Relatorio, as
 ''' the screen logs it) of the branch, customer, customer class, sellers, account plan (level 2 or 3), bank account and
-''' customer city chosen (all when none): the open ones due in the period, the received ones paid in it; each account
-''' under its customer (Analitico) or one line per customer (Sintetico, Tipo). The branch is required where the screen
+''' customer city chosen (all when none), of the kinds ticked (Filtro_Tipos), of individual or company customers, with or
+''' without a slip issued: the open ones due in the period, the received ones paid in it (or those issued or due in it,
+''' Filtro_Data); each account under its customer (or not grouped, Agrupamento_Cliente) in the order chosen
+''' (Ordem_Clientes, Ordenacao), with the customer's phone when asked, or one line per customer (Sintetico, Tipo). The branch is required where the screen
 ''' marks it. Pesquisar_Contas reads them off the screen's thread; Abrir_Relatorio opens them. Move_Foco is raised when a
 ''' filter is chosen.
 ''' </summary>
@@ -45,6 +47,27 @@ Public Class Classe_Contas_Receber_Recebidas_Relatorios
         End Set
     End Property
 
+    ''' <summary>The kinds of account the report is of (the Tipo_Conta_* ticked; every kind when none).</summary>
+    Public ReadOnly Property Filtro_Tipos As New Classe_Financeiro_Contas_Filtros_v2
+
+    ''' <summary>The date the period is of: due (the open accounts' default), payment (the received ones') or issue.</summary>
+    Public ReadOnly Property Lista_Filtro_Data As String() = {"Vencimento", "Pagamento", "Emissão"}
+    Public Property Filtro_Data As String = ""
+    Public ReadOnly Property Lista_Tipos_Clientes As String() = {"Todos", "Física", "Jurídica"}
+    Public Property Tipo_Cliente As String = "Todos"
+    Public ReadOnly Property Lista_Ordem_Clientes As String() = {"Código", "Nome"}
+    Public Property Ordem_Clientes As String = "Código"
+    Public ReadOnly Property Lista_Agrupamento_Cliente As String() = {"Cliente", "Nenhum"}
+    Public Property Agrupamento_Cliente As String = "Cliente"
+    ''' <summary>The order of each customer's accounts: by the period's date (Data), issue, due, payment, value or description.</summary>
+    Public ReadOnly Property Lista_Ordenacao As String() = {"Data", "Emissão", "Vencimento", "Pagamento", "Valor", "Descrição"}
+    Public Property Ordenacao As String = "Data"
+    ''' <summary>The customer's phone (Fone_1) is printed beside him.</summary>
+    Public Property Telefone_Cliente As Boolean
+    ''' <summary>Accounts whose slip was issued (they have our number), those without, or all.</summary>
+    Public ReadOnly Property Lista_Boleto As String() = {"Todas", "Com boleto emitido", "Sem boleto emitido"}
+    Public Property Boleto As String = "Todas"
+
     ''' <summary>Contas_A_Receber (open accounts) or another kind (received accounts), as the screen was opened.</summary>
     Public Property Tipo_Relatorio As Tipo_Relatorios_Contas
 
@@ -76,11 +99,37 @@ Public Class Classe_Contas_Receber_Recebidas_Relatorios
         End Get
     End Property
 
-    ''' <summary>Starts the screen's filters: the period of the current month.</summary>
+    ''' <summary>Starts the screen's filters: the period of the current month, of the due date (open accounts) or payment (received).</summary>
     Public Sub Inicializar()
         Data_Inicial = New Date(Date.Today.Year, Date.Today.Month, 1)
         Data_Final = Data_Inicial.Value.AddMonths(1).AddDays(-1)
+        Filtro_Data = If(Recebidas, "Pagamento", "Vencimento")
+        Envia_Propriedade_Alterada(NameOf(Filtro_Data))
     End Sub
+
+    ''' <summary>
+    ''' The accounts in the order chosen: the customers by code or name (Ordem_Clientes; not grouped, all in one list), and
+    ''' each one's accounts by the period's date (Datas: the date the period is of) or the issue, due or payment date, the
+    ''' larger value first or the description (Ordenacao).
+    ''' </summary>
+    Public Function Ordenar(Linhas As IEnumerable(Of Linha_Conta_Receber_Recebida), Data As Func(Of Linha_Conta_Receber_Recebida, Date?)) As List(Of Linha_Conta_Receber_Recebida)
+        Dim Por_Cliente As IOrderedEnumerable(Of Linha_Conta_Receber_Recebida)
+        If Agrupamento_Cliente = "Nenhum" Then
+            Por_Cliente = Linhas.OrderBy(Function(L) 0)
+        ElseIf Ordem_Clientes = "Nome" Then
+            Por_Cliente = Linhas.OrderBy(Function(L) L.Nome_Cliente).ThenBy(Function(L) L.Cliente)
+        Else
+            Por_Cliente = Linhas.OrderBy(Function(L) L.Cliente)
+        End If
+        Select Case Ordenacao
+            Case "Emissão" : Return Por_Cliente.ThenBy(Function(L) L.Emissao).ToList()
+            Case "Vencimento" : Return Por_Cliente.ThenBy(Function(L) L.Vencimento).ToList()
+            Case "Pagamento" : Return Por_Cliente.ThenBy(Function(L) L.Pagamento).ToList()
+            Case "Valor" : Return Por_Cliente.ThenByDescending(Function(L) L.Valor).ToList()
+            Case "Descrição" : Return Por_Cliente.ThenBy(Function(L) L.Descricao).ToList()
+        End Select
+        Return Por_Cliente.ThenBy(Data).ToList()
+    End Function
 
     ''' <summary>Whether the branch must be given, as the screen marks the field: the detailed report of each account.</summary>
     Public Function Filial_Requerida() As Boolean
@@ -110,24 +159,32 @@ Public Class Classe_Contas_Receber_Recebidas_Relatorios
         Dim Vendedor1 = Chave_Filtro(Detalhe_Vendedor), Vendedor2 = Chave_Filtro(Detalhe_Vendedor2)
         Dim Plano2 = Chave_Filtro(Detalhe_Plano_2), Plano3 = Chave_Filtro(Detalhe_Plano_3), Conta = Chave_Filtro(Detalhe_Contas_Bancarias)
         Dim Cidade_Cliente = If(Cidade, "").Trim()
+        Dim Tipos = Filtro_Tipos.Tipos_Marcados(), Todos_Tipos = Tipos.Count = 0
+        Dim Pela = If(String.IsNullOrEmpty(Filtro_Data), If(Pagas, "Pagamento", "Vencimento"), Filtro_Data)
+        Dim Fisica = If(Tipo_Cliente = "Física", "F", If(Tipo_Cliente = "Jurídica", "J", ""))
+        Dim Com_Boleto = Boleto = "Com boleto emitido", Sem_Boleto = Boleto = "Sem boleto emitido"
         Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Do_Plano2 = Contexto.Set(Of Plano_Contas3)().Where(Function(P) P.Ordem_Plano_Contas2 = Plano2).Select(Function(P) P.Ordem)
             Dim Contas = From C In Contexto.Set(Of Financeiro_Contas)().AsNoTracking()
                          Group Join F In Contexto.Set(Of Cli_For)() On C.Ordem_Cli_For Equals F.Ordem Into Clientes = Group
                          From F In Clientes.DefaultIfEmpty()
-                         Where C.Pagar_Receber = Receber AndAlso ((Pagas AndAlso C.Data_Pagamento IsNot Nothing AndAlso C.Data_Pagamento >= Inicio AndAlso C.Data_Pagamento < Fim) OrElse
-                                                                 (Not Pagas AndAlso C.Situacao = Aberto AndAlso C.Data_Vencimento >= Inicio AndAlso C.Data_Vencimento < Fim)) AndAlso
+                         Let Data = If(Pela = "Emissão", C.Data_Emissao, If(Pela = "Pagamento", C.Data_Pagamento, C.Data_Vencimento))
+                         Where C.Pagar_Receber = Receber AndAlso ((Pagas AndAlso C.Data_Pagamento IsNot Nothing) OrElse (Not Pagas AndAlso C.Situacao = Aberto)) AndAlso
+                               Data >= Inicio AndAlso Data < Fim AndAlso (Todos_Tipos OrElse Tipos.Contains(C.Tipo)) AndAlso (Fisica = "" OrElse F.Fisica_Juridica = Fisica) AndAlso
+                               (Not Com_Boleto OrElse (C.Nosso_Numero IsNot Nothing AndAlso C.Nosso_Numero <> "")) AndAlso (Not Sem_Boleto OrElse C.Nosso_Numero Is Nothing OrElse C.Nosso_Numero = "") AndAlso
                                (Filial = 0 OrElse C.Ordem_Filial = Filial) AndAlso (Cliente = 0 OrElse C.Ordem_Cli_For = Cliente) AndAlso
                                (Classe = 0 OrElse F.Ordem_Classe = Classe) AndAlso (Vendedor1 = 0 OrElse C.Ordem_Vendedor1 = Vendedor1) AndAlso
                                (Vendedor2 = 0 OrElse C.Ordem_Vendedor2 = Vendedor2) AndAlso (Conta = 0 OrElse C.Ordem_Conta_Bancaria = Conta) AndAlso
                                (Plano3 = 0 OrElse C.Ordem_Plano_Contas3 = Plano3) AndAlso (Plano2 = 0 OrElse Do_Plano2.Contains(C.Ordem_Plano_Contas3)) AndAlso
                                (Cidade_Cliente = "" OrElse F.Cidade = Cidade_Cliente)
-                         Select C, Nome_Cliente = F.Nome, Codigo_Cliente = F.Codigo
-            Return Contas.ToList().Select(Function(X) New Linha_Conta_Receber_Recebida With {
-                .Cliente = If(X.Codigo_Cliente Is Nothing, "", X.Codigo_Cliente & " - " & X.Nome_Cliente), .Descricao = X.C.Descricao,
+                         Select C, Nome_Cliente = F.Nome, Codigo_Cliente = F.Codigo, Fone = F.Fone_1
+            Dim Telefone = Telefone_Cliente
+            Return Ordenar(Contas.ToList().Select(Function(X) New Linha_Conta_Receber_Recebida With {
+                .Cliente = If(X.Codigo_Cliente Is Nothing, "", X.Codigo_Cliente & " - " & X.Nome_Cliente & If(Telefone AndAlso Not String.IsNullOrWhiteSpace(X.Fone), " - Fone: " & X.Fone, "")),
+                .Codigo_Cliente = X.Codigo_Cliente, .Nome_Cliente = X.Nome_Cliente, .Descricao = X.C.Descricao,
                 .Emissao = X.C.Data_Emissao, .Vencimento = X.C.Data_Vencimento, .Pagamento = X.C.Data_Pagamento,
-                .Valor = X.C.Valor_Total, .Valor_Recebido = X.C.Valor_Pago, .Contas = 1}).
-                OrderBy(Function(L) L.Cliente).ThenBy(Function(L) If(Pagas, L.Pagamento, L.Vencimento)).ToList()
+                .Valor = X.C.Valor_Total, .Valor_Recebido = X.C.Valor_Pago, .Contas = 1}),
+                Function(L) If(Pela = "Emissão", L.Emissao, If(Pela = "Pagamento", L.Pagamento, L.Vencimento)))
         End Using
     End Function
 
@@ -151,15 +208,19 @@ Public Class Classe_Contas_Receber_Recebidas_Relatorios
             If Recebidas Then Layout.Coluna("Valor_Recebido", "Recebido", "N2", True)
         Else
             Layout.Paisagem = True
-            Layout.Campo_Grupo = "Cliente"
-            Layout.Titulo_Grupo = "Cliente: "
+            If Agrupamento_Cliente = "Nenhum" Then
+                Layout.Coluna("Cliente", "Cliente")
+            Else
+                Layout.Campo_Grupo = "Cliente"
+                Layout.Titulo_Grupo = "Cliente: "
+            End If
             Layout.Coluna("Descricao", "Descrição").Coluna("Emissao", "Emissão", "dd/MM/yyyy").Coluna("Vencimento", "Vencimento", "dd/MM/yyyy")
             If Recebidas Then Layout.Coluna("Pagamento", "Recebimento", "dd/MM/yyyy")
             Layout.Coluna("Valor", "Valor", "N2", True)
             If Recebidas Then Layout.Coluna("Valor_Recebido", "Recebido", "N2", True)
         End If
         Layout.Cabecalho.Add(New Campo_Relatorio() With {.Text = Ambiente.Sistema.Nome_Empresa})
-        Layout.Cabecalho.Add(New Campo_Relatorio(If(Recebidas, "Recebimento", "Vencimento")) With {.Text = Data_Inicial.Value.ToString("dd/MM/yyyy") & " a " & Data_Final.Value.ToString("dd/MM/yyyy")})
+        Layout.Cabecalho.Add(New Campo_Relatorio(If(String.IsNullOrEmpty(Filtro_Data), If(Recebidas, "Recebimento", "Vencimento"), Filtro_Data)) With {.Text = Data_Inicial.Value.ToString("dd/MM/yyyy") & " a " & Data_Final.Value.ToString("dd/MM/yyyy")})
         Layout.Filtro("Filial", Detalhe_Filial.Valor_Detalhe)
         Layout.Filtro("Cliente", Detalhe_Fornecedor.Valor_Detalhe)
         Layout.Filtro("Classe de Cliente", Detalhe_Classe_Cliente.Valor_Detalhe)
@@ -169,6 +230,8 @@ Public Class Classe_Contas_Receber_Recebidas_Relatorios
         Layout.Filtro("Plano de Contas Nível 3", Detalhe_Plano_3.Valor_Detalhe)
         Layout.Filtro("Conta Bancária", Detalhe_Contas_Bancarias.Valor_Detalhe)
         Layout.Filtro("Cidade", Cidade)
+        Layout.Filtro("Clientes", If(Tipo_Cliente = "Todos", "", Tipo_Cliente))
+        Layout.Filtro("Boletos", If(Boleto = "Todas", "", Boleto))
         Relatorio.Aplica_Imagem(Layout.Imagem, Layout.Imagem.Location, Layout.Imagem.Size)
         Relatorio.Abrir(If(Sintetico, Por_Cliente(Lista), Lista), Layout)
     End Sub

@@ -173,7 +173,12 @@ Public Class Classe_Inventario_Relatorio
     ''' <summary>The code printed for the product: its own or the supplier code chosen.</summary>
     Private Function Codigo_Impresso(P As Prod_Serv) As String
         If Not Utilizar_Outro_Tipo_Codigo_Produto Then Return P.Codigo
-        Return {P.Cod_Fornec1, P.Cod_Fornec2, P.Cod_Fornec3, P.Cod_Fornec4, P.Cod_Fornec5, P.Cod_Fornec6}(Math.Min(Math.Max(Tipo_Codigo_Trocar, 1), 6) - 1)
+        Return Codigo_Fornecedor(P, Tipo_Codigo_Trocar)
+    End Function
+
+    ''' <summary>The supplier code Tipo (1 to 6) of the product, which the reports' "Apresentar" choice prints instead of its own.</summary>
+    Public Shared Function Codigo_Fornecedor(P As Prod_Serv, Tipo As Integer) As String
+        Return {P.Cod_Fornec1, P.Cod_Fornec2, P.Cod_Fornec3, P.Cod_Fornec4, P.Cod_Fornec5, P.Cod_Fornec6}(Math.Min(Math.Max(Tipo, 1), 6) - 1)
     End Function
 
     ''' <summary>

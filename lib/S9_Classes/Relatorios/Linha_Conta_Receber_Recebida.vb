@@ -5,6 +5,9 @@
 Public Class Linha_Conta_Receber_Recebida
 
     Public Property Cliente As String
+    ''' <summary>The customer's code and name (the customers' order).</summary>
+    Public Property Codigo_Cliente As String
+    Public Property Nome_Cliente As String
     Public Property Descricao As String
     Public Property Emissao As Date?
     Public Property Vencimento As Date?

@@ -3,6 +3,9 @@ Public Class Linha_Venda_Periodo_Produto
 
     Public Property Periodo As String
     Public Property Produto As String
+    ''' <summary>The product's code (or the supplier code shown in its place) and name.</summary>
+    Public Property Codigo As String
+    Public Property Nome As String
     Public Property Quantidade As Decimal
     Public Property Valor As Decimal
 
