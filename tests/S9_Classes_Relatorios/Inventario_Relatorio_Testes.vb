@@ -38,4 +38,13 @@ Public Class Inventario_Relatorio_Testes
         Assert.Equal(3D, Classe_Inventario_Relatorio.Saldos(Itens.AsQueryable(), Movimentos.AsQueryable(), 1, Nothing, True)(9))
     End Sub
 
+    ''' <summary>The reports' Trocar choice prints the supplier code chosen for the product's, its own when it has none.</summary>
+    <Fact>
+    Public Sub Trocar_Imprime_O_Codigo_Do_Fornecedor_Escolhido()
+        Dim Produtos = {New Prod_Serv With {.Codigo = "100", .Cod_Fornec2 = "F-2"}, New Prod_Serv With {.Codigo = "200"}}.AsQueryable()
+        Dim Codigo = Classe_Inventario_Relatorio.Trocador(Produtos, {"100", "200", "300"}, True, 2)
+        Assert.Equal({"F-2", "200", "300"}, {"100", "200", "300"}.Select(Codigo))
+        Assert.Equal("100", Classe_Inventario_Relatorio.Trocador(Produtos, {"100"}, False, 2)("100"))
+    End Sub
+
 End Class

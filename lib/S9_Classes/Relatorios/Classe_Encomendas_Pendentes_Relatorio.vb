@@ -7,13 +7,20 @@ Imports S9_Utilitarios_Dados
 ''' <summary>
 ''' Report of the customer orders (Encomendas) still pending, made in the period, of the branch, supplier and product
 ''' chosen (all when none), under each supplier: the customer, product, quantity ordered and available and the date
-''' they were ordered from the supplier. Pesquisar_Encomendas_Pendentes validates the period, reads them and raises
+''' they were ordered from the supplier (a page each when Quebrar_Pagina; a supplier code for the product's with
+''' Utilizar_Outro_Tipo_Codigo_Produto). Pesquisar_Encomendas_Pendentes validates the period, reads them and raises
 ''' Pesquisa_Concluida; Abrir_Relatorio prints them.
 ''' </summary>
 Public Class Classe_Encomendas_Pendentes_Relatorio
     Inherits Classe_Relatorio_Periodo
 
     Public Event Pesquisa_Concluida As Pesquisa_ConcluidaEventHandler
+
+    ''' <summary>Each supplier starts a new page (Pular).</summary>
+    Public Property Quebrar_Pagina As Boolean
+    ''' <summary>Trocar: the supplier code Tipo_Codigo_Trocar (1 to 6) is printed for the product's own.</summary>
+    Public Property Utilizar_Outro_Tipo_Codigo_Produto As Boolean
+    Public Property Tipo_Codigo_Trocar As Integer = 1
 
     Private Shared ReadOnly Property Conexao As String
         Get
@@ -48,10 +55,11 @@ Public Class Classe_Encomendas_Pendentes_Relatorio
                                    (Produto = 0 OrElse E.Ordem_Prod_Serv = Produto)
                              Select E.Data, E.Sequencia, Codigo_Cliente = C.Codigo, Nome_Cliente = C.Nome, P.Codigo, P.Nome, E.Quantidade, E.Quantidade_Disponivel,
                                     Codigo_Fornecedor = If(F Is Nothing, "", F.Codigo), Nome_Fornecedor = If(F Is Nothing, "", F.Nome), E.Data_Pedido_Fornecedor).ToList()
+                Dim Codigo_Trocado = Classe_Inventario_Relatorio.Trocador(Contexto.Set(Of Prod_Serv)().AsNoTracking(), Lidas.Select(Function(E) E.Codigo), Utilizar_Outro_Tipo_Codigo_Produto, Tipo_Codigo_Trocar)
                 Lista = Lidas.Select(Function(E) New Linha_Encomenda_Pendente With {
                                          .Fornecedor = If(E.Nome_Fornecedor = "", "(sem fornecedor)", E.Codigo_Fornecedor & " - " & E.Nome_Fornecedor),
                                          .Data = E.Data, .Sequencia = E.Sequencia, .Cliente = E.Codigo_Cliente & " - " & E.Nome_Cliente,
-                                         .Produto = E.Codigo & " - " & E.Nome, .Quantidade = E.Quantidade, .Quantidade_Disponivel = E.Quantidade_Disponivel,
+                                         .Produto = Codigo_Trocado(E.Codigo) & " - " & E.Nome, .Quantidade = E.Quantidade, .Quantidade_Disponivel = E.Quantidade_Disponivel,
                                          .Data_Pedido_Fornecedor = E.Data_Pedido_Fornecedor}).
                               OrderBy(Function(E) E.Fornecedor).ThenBy(Function(E) E.Data).ThenBy(Function(E) E.Sequencia).ToList()
             End Using
@@ -65,7 +73,7 @@ Public Class Classe_Encomendas_Pendentes_Relatorio
 
     ''' <summary>Prints the pending orders read under each supplier.</summary>
     Public Sub Abrir_Relatorio()
-        Dim Modelo As New Modelo_Relatorio("Encomendas Pendentes") With {.Campo_Grupo = "Fornecedor", .Titulo_Grupo = "Fornecedor: "}
+        Dim Modelo As New Modelo_Relatorio("Encomendas Pendentes") With {.Campo_Grupo = "Fornecedor", .Titulo_Grupo = "Fornecedor: ", .Quebrar_Pagina = Quebrar_Pagina}
         Modelo.Coluna("Data", "Data", "dd/MM/yyyy").Coluna("Sequencia", "Encomenda").Coluna("Cliente", "Cliente").Coluna("Produto", "Produto").
             Coluna("Quantidade", "Quantidade", "N3", True).Coluna("Quantidade_Disponivel", "Disponível", "N3", True).
             Coluna("Data_Pedido_Fornecedor", "Pedido ao Fornecedor", "dd/MM/yyyy")

@@ -50,6 +50,11 @@ Public Class Classe_Estoque_Analitico_Relatorio
 
     ''' <summary>The months of the products read by the last search, by product and month.</summary>
     Public Property Lista As New List(Of Linha_Estoque_Mes)
+    ''' <summary>The products by name or code; Troca Código: the supplier code Tipo_Codigo_Trocar (1 to 6) for the product's own.</summary>
+    Public ReadOnly Property Lista_Ordem As String() = {"Nome", "Código"}
+    Public Property Ordem As String = "Nome"
+    Public Property Utilizar_Outro_Tipo_Codigo_Produto As Boolean
+    Public Property Tipo_Codigo_Trocar As Integer = 1
 
 
     ''' <summary>The branch and the year are required.</summary>
@@ -90,10 +95,14 @@ Public Class Classe_Estoque_Analitico_Relatorio
                          Group By Ordem_Prod_Serv = I.Ordem_Prod_Serv, Mes = If(M.Data < Inicio, 0, M.Data.Value.Month), E_Entrada = (M.Entrada_Saida = Entrada)
                          Into Quantidade = Sum(I.Quantidade)).ToList()
             Dim Ordens = Somas.Select(Function(S) S.Ordem_Prod_Serv).Distinct().ToList()
-            Dim Nomes = Contexto.Set(Of Prod_Serv)().AsNoTracking().Where(Function(P) Ordens.Contains(P.Ordem)).
-                Select(Function(P) New With {P.Ordem, P.Codigo, P.Nome}).ToList().ToDictionary(Function(P) CType(P.Ordem, Integer?), Function(P) P.Codigo & " - " & P.Nome)
+            Dim Produtos = Contexto.Set(Of Prod_Serv)().AsNoTracking().Where(Function(P) Ordens.Contains(P.Ordem)).ToList()
+            Dim Trocar = Utilizar_Outro_Tipo_Codigo_Produto, Por_Codigo = Ordem = "Código"
+            Dim Nomes = Produtos.ToDictionary(Function(P) CType(P.Ordem, Integer?),
+                                              Function(P) If(Trocar AndAlso Not String.IsNullOrWhiteSpace(Classe_Inventario_Relatorio.Codigo_Fornecedor(P, Tipo_Codigo_Trocar)),
+                                                             Classe_Inventario_Relatorio.Codigo_Fornecedor(P, Tipo_Codigo_Trocar), P.Codigo) & " - " & P.Nome)
+            Dim Chaves = Produtos.ToDictionary(Function(P) CType(P.Ordem, Integer?), Function(P) If(Por_Codigo, P.Codigo, P.Nome))
             Lista = New List(Of Linha_Estoque_Mes)
-            For Each Do_Produto In Somas.GroupBy(Function(S) S.Ordem_Prod_Serv).OrderBy(Function(G) If(Nomes.ContainsKey(G.Key), Nomes(G.Key), ""))
+            For Each Do_Produto In Somas.GroupBy(Function(S) S.Ordem_Prod_Serv).OrderBy(Function(G) If(Chaves.ContainsKey(G.Key), Chaves(G.Key), ""))
                 Dim Saldo_Inicial = Do_Produto.Where(Function(S) S.Mes = 0).Sum(Function(S) If(S.E_Entrada, S.Quantidade, -S.Quantidade))
                 Dim Entradas = Do_Produto.Where(Function(S) S.Mes > 0 AndAlso S.E_Entrada).ToDictionary(Function(S) S.Mes, Function(S) S.Quantidade)
                 Dim Saidas = Do_Produto.Where(Function(S) S.Mes > 0 AndAlso Not S.E_Entrada).ToDictionary(Function(S) S.Mes, Function(S) S.Quantidade)

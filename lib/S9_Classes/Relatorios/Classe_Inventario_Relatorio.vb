@@ -182,6 +182,18 @@ Public Class Classe_Inventario_Relatorio
     End Function
 
     ''' <summary>
+    ''' What the reports' "Trocar"/"Apresentar" choice prints for a product code: with Trocar, the supplier code Tipo (1 to 6)
+    ''' of the product of that code among Codigos (read from Produtos), its own code when it has none; else the code itself.
+    ''' </summary>
+    Public Shared Function Trocador(Produtos As IQueryable(Of Prod_Serv), Codigos As IEnumerable(Of String), Trocar As Boolean, Tipo As Integer) As Func(Of String, String)
+        If Not Trocar Then Return Function(Codigo) Codigo
+        Dim Lista = Codigos.Where(Function(C) C IsNot Nothing).Distinct().ToList()
+        Dim Trocados = Produtos.Where(Function(P) Lista.Contains(P.Codigo)).ToList().
+            GroupBy(Function(P) P.Codigo).ToDictionary(Function(G) G.Key, Function(G) Codigo_Fornecedor(G.First(), Tipo))
+        Return Function(Codigo) If(Codigo IsNot Nothing AndAlso Trocados.ContainsKey(Codigo) AndAlso Not String.IsNullOrWhiteSpace(Trocados(Codigo)), Trocados(Codigo), Codigo)
+    End Function
+
+    ''' <summary>
     ''' The inventory's lines of the products given: their stock (Saldos), unit value (Valores) and total, their last
     ''' three purchases (newest first), the name of the last purchase's note when asked, by the options; by name or code
     ''' under their class.

@@ -72,19 +72,28 @@ Public Class Classe_Prod_Serv_Promocional_Relatorio
         Return Escolhidas.OrderBy(Function(P) P.Codigo).ThenBy(Function(P) P.Data_Inicial).ToList()
     End Function
 
+    ''' <summary>Trocar: the supplier code Tipo_Codigo_Trocar (1 to 6) is printed for the product's own.</summary>
+    Public Property Utilizar_Outro_Tipo_Codigo_Produto As Boolean
+    Public Property Tipo_Codigo_Trocar As Integer = 1
+
     Private Function Ler() As List(Of Linha_Promocao_Relatorio)
         Dim Filial = Ordem_De(Detalhe_Filial)
         Dim Classe = Ordem_De(Detalhe_ProdServ_Classe), Subclasse = Ordem_De(Detalhe_ProdServ_SubClasse)
         Dim Grupo = Ordem_De(Detalhe_Grupo), Familia = Ordem_De(Detalhe_Familia)
         Dim P1 = Ordem_De(Detalhe_Pesquisa_1), P2 = Ordem_De(Detalhe_Pesquisa_2), P3 = Ordem_De(Detalhe_Pesquisa_3)
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
-            Return (From V In Contexto.Set(Of View_Prod_Serv_Promocional)().AsNoTracking()
+            Dim Lidas = (From V In Contexto.Set(Of View_Prod_Serv_Promocional)().AsNoTracking()
                     Join P In Contexto.Set(Of Prod_Serv)() On V.Ordem_Prod_Serv Equals P.Ordem
                     Where V.Ordem_Filial = Filial AndAlso (Classe = 0 OrElse P.Ordem_Classe = Classe) AndAlso (Subclasse = 0 OrElse P.Ordem_Subclasse = Subclasse) AndAlso
                           (Grupo = 0 OrElse P.Ordem_Grupo = Grupo) AndAlso (Familia = 0 OrElse P.Ordem_Familia = Familia) AndAlso
                           (P1 = 0 OrElse P.Ordem_Pesquisa1 = P1) AndAlso (P2 = 0 OrElse P.Ordem_Pesquisa2 = P2) AndAlso (P3 = 0 OrElse P.Ordem_Pesquisa3 = P3)
                     Select New Linha_Promocao_Relatorio With {.Codigo = P.Codigo, .Nome = P.Nome, .Filial = V.Nome_Filial, .Tabela = V.Nome_Tabela,
                                                               .Data_Inicial = V.Data_Inicial, .Data_Final = V.Data_Final, .Preco = V.Preco}).ToList()
+            Dim Codigo = Classe_Inventario_Relatorio.Trocador(Contexto.Set(Of Prod_Serv)().AsNoTracking(), Lidas.Select(Function(L) L.Codigo), Utilizar_Outro_Tipo_Codigo_Produto, Tipo_Codigo_Trocar)
+            For Each Linha In Lidas
+                Linha.Codigo = Codigo(Linha.Codigo)
+            Next
+            Return Lidas
         End Using
     End Function
 

@@ -36,6 +36,9 @@ Public Class Classe_Produtos_Comprar_Demanda_Relatorio
     Public Property Qtde_Compra As Decimal
     ''' <summary>By stock (1), name (2), demand (3) or quantity to buy (4).</summary>
     Public Property Ordem_Demanda As Integer = 2
+    ''' <summary>Trocar: the supplier code Tipo_Codigo_Trocar (1 to 6) is printed for the product's own.</summary>
+    Public Property Utilizar_Outro_Tipo_Codigo_Produto As Boolean
+    Public Property Tipo_Codigo_Trocar As Integer = 1
 
     Private _Pesquisa As Task
 
@@ -101,7 +104,8 @@ Public Class Classe_Produtos_Comprar_Demanda_Relatorio
                                           (Grupo = 0 OrElse P.Ordem_Grupo = Grupo) AndAlso (Familia = 0 OrElse P.Ordem_Familia = Familia) AndAlso
                                           (Fabricante = 0 OrElse P.Ordem_Fabricante = Fabricante) AndAlso
                                           (P1 = 0 OrElse P.Ordem_Pesquisa1 = P1) AndAlso (P2 = 0 OrElse P.Ordem_Pesquisa2 = P2) AndAlso (P3 = 0 OrElse P.Ordem_Pesquisa3 = P3)
-                    Dim Produtos = Filtrados.Select(Function(P) New With {P.Ordem, P.Codigo, P.Nome}).ToList()
+                    Dim Trocar = Utilizar_Outro_Tipo_Codigo_Produto, Tipo_Codigo = Tipo_Codigo_Trocar
+                    Dim Produtos = Filtrados.ToList().Select(Function(P) New With {P.Ordem, .Codigo = If(Trocar, Classe_Inventario_Relatorio.Codigo_Fornecedor(P, Tipo_Codigo), P.Codigo), P.Nome}).ToList()
                     Dim Ordens = Filtrados.Select(Function(P) CType(P.Ordem, Integer?))
                     Dim Itens = From I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking()
                                 Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem

@@ -39,6 +39,12 @@ Public Class Classe_Ultima_Compra_Relatorio
     Public ReadOnly Property Lista_Tipos As JaltaRio_Funcoes.Lista_Combo = JaltaRio_Funcoes.Ex_Enumeradores.Listar(Of Tipo_Ultima_Compra_Relatorio)(GetType(Tipo_Ultima_Compra_Relatorio))
     ''' <summary>The inactive products too.</summary>
     Public Property Inativos As Boolean
+    ''' <summary>Trocar: the supplier code Tipo_Codigo_Trocar (1 to 6) is printed for the product's own.</summary>
+    Public Property Utilizar_Outro_Tipo_Codigo_Produto As Boolean
+    Public Property Tipo_Codigo_Trocar As Integer = 1
+    ''' <summary>The product's cost in the branch, average cost or price of a table (Tabela_Custo, as the inventory report lists them) is printed.</summary>
+    Public Property Mostrar_Custo As Boolean
+    Public Property Tabela_Custo As Integer = Classe_Inventario_Relatorio.Preco_Custo
 
     ''' <summary>The lines read by the last search.</summary>
     Public Property Linhas As New List(Of Linha_Ultima_Compra)
@@ -79,6 +85,13 @@ Public Class Classe_Ultima_Compra_Relatorio
                                                                                     .Sequencia = M.Sequencia, .Fornecedor = F.Nome, .Quantidade = I.Quantidade,
                                                                                     .Preco_Unitario = I.Preco_Unitario}).ToList()
                                 Linhas = Ultimas(Compras, Tipo_Lista)
+                                Dim Codigo = Classe_Inventario_Relatorio.Trocador(Contexto.Set(Of Prod_Serv)().AsNoTracking(), Linhas.Select(Function(L) L.Codigo), Utilizar_Outro_Tipo_Codigo_Produto, Tipo_Codigo_Trocar)
+                                Dim Custos = If(Mostrar_Custo, Classe_Inventario_Relatorio.Valores(Tabela_Custo, Filial, Contexto.Set(Of Prod_Serv_Filial)().AsNoTracking(),
+                                                                                                   Contexto.Set(Of Prod_Serv_Precos)().AsNoTracking()), New Dictionary(Of Integer, Decimal))
+                                For Each Linha In Linhas
+                                    Linha.Codigo = Codigo(Linha.Codigo)
+                                    If Custos.ContainsKey(Linha.Ordem_Prod_Serv) Then Linha.Custo = Custos(Linha.Ordem_Prod_Serv)
+                                Next
                             End Using
                         End Sub)
     End Function
@@ -93,6 +106,7 @@ Public Class Classe_Ultima_Compra_Relatorio
         Layout.Coluna("Codigo", "Código").Coluna("Produto", "Produto")
         If Tipo <> Tipo_Ultima_Compra_Relatorio.Por_Fornecedor Then Layout.Coluna("Fornecedor", "Fornecedor")
         Layout.Coluna("Data", "Última compra", "dd/MM/yyyy").Coluna("Quantidade", "Quantidade", "N3").Coluna("Preco_Unitario", "Preço unitário", "N2")
+        If Mostrar_Custo Then Layout.Coluna("Custo", "Custo", "N2")
         Layout.Cabecalho.Add(New Campo_Relatorio() With {.Text = Ambiente.Sistema.Nome_Empresa})
         Layout.Filtro("Filial", Detalhe_Filial.Valor_Detalhe)
         Layout.Filtro("Fornecedor", Detalhe_Fornecedor.Valor_Detalhe)

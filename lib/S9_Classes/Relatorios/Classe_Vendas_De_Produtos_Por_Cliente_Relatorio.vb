@@ -43,6 +43,9 @@ Public Class Classe_Vendas_De_Produtos_Por_Cliente_Relatorio
 
     ''' <summary>The products bought by each customer, read by the last search.</summary>
     Public Property Lista As New List(Of Linha_Produto_Cliente)
+    ''' <summary>Trocar: the supplier code Tipo_Codigo_Trocar (1 to 6) is printed for the product's own.</summary>
+    Public Property Utilizar_Outro_Tipo_Codigo_Produto As Boolean
+    Public Property Tipo_Codigo_Trocar As Integer = 1
 
 
     ''' <summary>Reads the products sold to each customer of the filters (Lista); Pesquisa_Concluida follows (with the error, if any).</summary>
@@ -76,6 +79,10 @@ Public Class Classe_Vendas_De_Produtos_Por_Cliente_Relatorio
                         Select(Function(L) New Linha_Produto_Cliente With {.Cliente = L.Codigo_Cliente & " - " & L.Nome_Cliente, .Codigo = L.Codigo, .Produto = L.Nome,
                                                                            .Quantidade = L.Quantidade, .Total = L.Total}).
                         OrderBy(Function(L) L.Cliente).ThenBy(Function(L) L.Produto).ToList()
+                Dim Codigo_Trocado = Classe_Inventario_Relatorio.Trocador(Contexto.Set(Of Prod_Serv)().AsNoTracking(), Lista.Select(Function(L) L.Codigo), Utilizar_Outro_Tipo_Codigo_Produto, Tipo_Codigo_Trocar)
+                For Each Linha In Lista
+                    Linha.Codigo = Codigo_Trocado(Linha.Codigo)
+                Next
             End Using
         Catch ex As Exception
             Erro = ex

@@ -42,6 +42,10 @@ Public Class Classe_Vendas_Varias_Filiais_Relatorio
         End Set
     End Property
 
+    ''' <summary>Trocar: the supplier code Tipo_Codigo_Trocar (1 to 6) is printed for the product's own.</summary>
+    Public Property Utilizar_Outro_Tipo_Codigo_Produto As Boolean
+    Public Property Tipo_Codigo_Trocar As Integer = 1
+
     ''' <summary>The rows read by Pesquisar_Vendas.</summary>
     Public ReadOnly Property Linhas As List(Of Linha_Vendas_Varias_Filiais)
         Get
@@ -79,6 +83,10 @@ Public Class Classe_Vendas_Varias_Filiais_Relatorio
             Dim Ordens = Vendas.Select(Function(V) V.Ordem).ToList()
             Dim Itens = Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking().Where(Function(I) Ordens.Contains(I.Ordem_Movimento)).ToList()
             _Linhas = Montar_Linhas(Vendas, Itens, Filiais())
+            Dim Codigo = Classe_Inventario_Relatorio.Trocador(Contexto.Set(Of Prod_Serv)().AsNoTracking(), _Linhas.Select(Function(L) L.Codigo), Utilizar_Outro_Tipo_Codigo_Produto, Tipo_Codigo_Trocar)
+            For Each Linha In _Linhas
+                Linha.Codigo = Codigo(Linha.Codigo)
+            Next
         End Using
         RaiseEvent Terminou_Busca()
     End Sub

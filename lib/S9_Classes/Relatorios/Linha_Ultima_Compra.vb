@@ -8,4 +8,6 @@ Public Class Linha_Ultima_Compra
     Public Property Fornecedor As String
     Public Property Quantidade As Decimal
     Public Property Preco_Unitario As Decimal
+    ''' <summary>The product's cost (or price) in the table chosen, when shown.</summary>
+    Public Property Custo As Decimal
 End Class
