@@ -1,3 +1,5 @@
+Imports S9_Ambiente.Enumerador.Financeiro
+Imports S9_Classe_Dados
 Imports S9_Classes
 Imports Xunit
 
@@ -10,6 +12,27 @@ Public Class Cheques_Relatorio_Testes
         Assert.Equal("Sem vendedor", Classe_Cheques_Relatorio.Grupo_Do_Cheque(Classe_Cheques_Relatorio.Agrupamentos.Vendedor, "ANA", "", "01", Emissao))
         Assert.Equal("Sem caixa", Classe_Cheques_Relatorio.Grupo_Do_Cheque(Classe_Cheques_Relatorio.Agrupamentos.Caixa, "ANA", "BETO", Nothing, Emissao))
         Assert.Equal("07/04/2026", Classe_Cheques_Relatorio.Grupo_Do_Cheque(Classe_Cheques_Relatorio.Agrupamentos.Data_Emissao, "ANA", "BETO", "01", Emissao))
+    End Sub
+
+    ''' <summary>The situation boxes keep their cheques: open ones, and a settled cheque as passed on (settled by a payment) or received.</summary>
+    <Fact>
+    Public Sub Situacoes_Marcadas_Separam_Repassados_De_Recebidos()
+        Dim Codigo = Function(S As Situacao_Conta) Classe_Financeiro_Contas_Filtros_v2.Codigo(S)
+        Dim Cheques = {New Financeiro_Contas With {.Ordem = 1, .Situacao = Codigo(Situacao_Conta.Em_Aberto)},
+                       New Financeiro_Contas With {.Ordem = 2, .Situacao = Codigo(Situacao_Conta.Efetivada), .Ordem_Formas_Recebimento_Pagamento = 7},
+                       New Financeiro_Contas With {.Ordem = 3, .Situacao = Codigo(Situacao_Conta.Efetivada), .Ordem_Formas_Recebimento_Pagamento = 8},
+                       New Financeiro_Contas With {.Ordem = 4, .Situacao = Codigo(Situacao_Conta.EM_CUSTODIA)}}.AsQueryable()
+        Dim Registros = {New Financeiro_Formas_Recebimento_Pagamento_v2 With {.Ordem = 7, .Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Pagar)},
+                         New Financeiro_Formas_Recebimento_Pagamento_v2 With {.Ordem = 8, .Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber)}}.AsQueryable()
+        Dim Relatorio As New Classe_Cheques_Relatorio
+
+        Assert.Equal(4, Relatorio.Filtrar_Situacoes(Cheques, Registros).Count())
+        Relatorio.Em_Aberto = True
+        Relatorio.Repassado = True
+        Assert.Equal({1, 2}, Relatorio.Filtrar_Situacoes(Cheques, Registros).Select(Function(C) C.Ordem))
+        Relatorio.Repassado = False
+        Relatorio.Recebido = True
+        Assert.Equal({1, 3}, Relatorio.Filtrar_Situacoes(Cheques, Registros).Select(Function(C) C.Ordem))
     End Sub
 
 End Class

@@ -6,8 +6,9 @@ Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' Report of the cheques received (receivable accounts of the cheque kinds) issued in a period, of the branch
-''' (required) and, when chosen, of the cash register, the seller and the customer, grouped by customer, seller,
+''' Report of the cheques received (receivable accounts of the cheque kinds) issued (or due, Data_Considerar) in a period,
+''' of the branch (required) and, when chosen, of the cash register, the seller, the customer and the situations ticked
+''' (Situacoes), in the order chosen (Ordem) within their group, grouped by customer, seller,
 ''' cash register or day of issue (the grouping other than by customer and the cash register filter in the
 ''' Corporate edition only). Pesquisar_Cheques reads them and raises Pesquisa_Concluida; Abrir_Relatorio prints them.
 ''' </summary>
@@ -37,6 +38,46 @@ Public Class Classe_Cheques_Relatorio
     Public ReadOnly Property Lista_Agrupamentos As Agrupamentos() = {Agrupamentos.Cliente, Agrupamentos.Vendedor, Agrupamentos.Caixa, Agrupamentos.Data_Emissao}
     Public Property Agrupamento As Agrupamentos = Agrupamentos.Cliente
 
+    ''' <summary>The date the period is of, and the order of the cheques within their group.</summary>
+    Public ReadOnly Property Lista_Data_Considerar As String() = {"Emissão", "Vencimento"}
+    Public Property Data_Considerar As String = "Emissão"
+    Public ReadOnly Property Lista_Ordem As String() = {"Emissão", "Vencimento", "Número", "Valor"}
+    Public Property Ordem As String = "Emissão"
+
+    ''' <summary>The situations ticked (every cheque when none): open, returned, passed on (settled by a payment), received
+    ''' (settled otherwise), in custody, discounted and still open at the bank, discounted and settled, cancelled,
+    ''' deposited, renegotiated.</summary>
+    Public Property Em_Aberto As Boolean
+    Public Property Devolvido As Boolean
+    Public Property Repassado As Boolean
+    Public Property Recebido As Boolean
+    Public Property Custodiado As Boolean
+    Public Property Descontado As Boolean
+    Public Property Descontado_Baixado As Boolean
+    Public Property Cancelado As Boolean
+    Public Property Depositados As Boolean
+    Public Property Renegociado As Boolean
+
+    ''' <summary>The cheques of the situations ticked (all when none); Registros: the settlements, which tell a cheque passed on in a payment from one received.</summary>
+    Public Function Filtrar_Situacoes(Contas As IQueryable(Of Financeiro_Contas), Registros As IQueryable(Of Financeiro_Formas_Recebimento_Pagamento_v2)) As IQueryable(Of Financeiro_Contas)
+        If Not (Em_Aberto OrElse Devolvido OrElse Repassado OrElse Recebido OrElse Custodiado OrElse Descontado OrElse Descontado_Baixado OrElse Cancelado OrElse
+                Depositados OrElse Renegociado) Then Return Contas
+        Dim C_ = Function(S As Situacao_Conta) Classe_Financeiro_Contas_Filtros_v2.Codigo(S)
+        Dim Codigos As New List(Of String)
+        If Em_Aberto Then Codigos.Add(C_(Situacao_Conta.Em_Aberto))
+        If Devolvido Then Codigos.Add(C_(Situacao_Conta.Devolvido))
+        If Custodiado Then Codigos.Add(C_(Situacao_Conta.EM_CUSTODIA))
+        If Descontado Then Codigos.Add(C_(Situacao_Conta.Aberto_Descontado))
+        If Descontado_Baixado Then Codigos.Add(C_(Situacao_Conta.DESCONTADO))
+        If Cancelado Then Codigos.AddRange({C_(Situacao_Conta.Cancelada), C_(Situacao_Conta.Cancelado)})
+        If Depositados Then Codigos.Add(C_(Situacao_Conta.Depositada))
+        Dim Efetivada = C_(Situacao_Conta.Efetivada), Pagar = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Pagar)
+        Dim Com_Repassados = Repassado, Com_Recebidos = Recebido, Com_Renegociados = Renegociado
+        Return Contas.Where(Function(C) Codigos.Contains(C.Situacao) OrElse (Com_Renegociados AndAlso If(C.Ordem_Renegociado_Agrupado, 0) <> 0) OrElse
+                                        (C.Situacao = Efetivada AndAlso
+                                         If(Registros.Any(Function(R) R.Ordem = C.Ordem_Formas_Recebimento_Pagamento AndAlso R.Pagar_Receber = Pagar), Com_Repassados, Com_Recebidos)))
+    End Function
+
     ''' <summary>The cheques read by the last search, by group and issue.</summary>
     Public Property Lista As New List(Of Linha_Cheque_Relatorio)
 
@@ -60,11 +101,13 @@ Public Class Classe_Cheques_Relatorio
             Dim Cheques = Classe_Financeiro_Contas_Filtros_v2.Codigos_Cheque()
             Dim Inicio = Data_Inicial.Value.Date, Fim = Data_Final.Value.Date.AddDays(1)
             Dim Filial = Chave_Filtro(Detalhe_Filial), Caixa = Chave_Filtro(Detalhe_Caixa), Vendedor = Chave_Filtro(Detalhe_Vendedor), Cliente = Chave_Filtro(Detalhe_Cli_For)
+            Dim Por_Vencimento = Data_Considerar = "Vencimento"
             Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
-                Dim Lidos = (From C In Contexto.Set(Of Financeiro_Contas)().AsNoTracking()
+                Dim Lidos = (From C In Filtrar_Situacoes(Contexto.Set(Of Financeiro_Contas)().AsNoTracking(), Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)())
                              Join P In Contexto.Set(Of Cli_For)() On C.Ordem_Cli_For Equals P.Ordem
+                             Let Data = If(Por_Vencimento, C.Data_Vencimento, C.Data_Emissao)
                              Where C.Pagar_Receber = Receber AndAlso Cheques.Contains(C.Tipo_Conta) AndAlso C.Ordem_Filial = Filial AndAlso
-                                   C.Data_Emissao >= Inicio AndAlso C.Data_Emissao < Fim AndAlso
+                                   Data >= Inicio AndAlso Data < Fim AndAlso
                                    (Caixa = 0 OrElse C.Ordem_Caixa = Caixa) AndAlso (Vendedor = 0 OrElse C.Ordem_Vendedor1 = Vendedor) AndAlso
                                    (Cliente = 0 OrElse C.Ordem_Cli_For = Cliente)
                              Select Codigo = P.Codigo, P.Nome, C.Cheque_Numero, C.Data_Emissao, C.Data_Vencimento, C.Situacao, C.Valor_Total,
@@ -80,7 +123,10 @@ Public Class Classe_Cheques_Relatorio
                                                                   If(Caixas_Lidos.ContainsKey(L.Ordem_Caixa), Caixas_Lidos(L.Ordem_Caixa), ""), L.Data_Emissao),
                                          .Cliente = L.Codigo & " - " & L.Nome, .Numero = L.Cheque_Numero, .Data_Emissao = L.Data_Emissao,
                                          .Data_Vencimento = L.Data_Vencimento, .Situacao = L.Situacao, .Valor_Total = L.Valor_Total}).
-                             OrderBy(Function(L) If(Agrupamento = Agrupamentos.Data_Emissao, "", L.Grupo)).ThenBy(Function(L) L.Data_Emissao).ThenBy(Function(L) L.Numero).ToList()
+                             OrderBy(Function(L) If(Agrupamento = Agrupamentos.Data_Emissao, "", L.Grupo)).
+                             ThenBy(Function(L) If(Ordem = "Vencimento", L.Data_Vencimento, If(Ordem = "Emissão", L.Data_Emissao, Nothing))).
+                             ThenBy(Function(L) If(Ordem = "Número", L.Numero, "")).ThenByDescending(Function(L) If(Ordem = "Valor", L.Valor_Total, 0D)).
+                             ThenBy(Function(L) L.Data_Emissao).ThenBy(Function(L) L.Numero).ToList()
             End Using
         Catch ex As Exception
             Erro = ex
@@ -109,7 +155,7 @@ Public Class Classe_Cheques_Relatorio
         If Agrupamento <> Agrupamentos.Cliente Then Layout.Coluna("Cliente", "Cliente")
         Layout.Coluna("Situacao", "Situação").Coluna("Valor_Total", "Valor", "N2", True)
         Layout.Cabecalho.Add(New Campo_Relatorio() With {.Text = Ambiente.Sistema.Nome_Empresa})
-        Layout.Cabecalho.Add(New Campo_Relatorio("Período") With {.Text = Data_Inicial.Value.ToString("dd/MM/yyyy") & " a " & Data_Final.Value.ToString("dd/MM/yyyy")})
+        Layout.Cabecalho.Add(New Campo_Relatorio("Período (" & Data_Considerar & ")") With {.Text = Data_Inicial.Value.ToString("dd/MM/yyyy") & " a " & Data_Final.Value.ToString("dd/MM/yyyy")})
         Layout.Filtro("Filial", Detalhe_Filial.Valor_Detalhe)
         Layout.Filtro("Caixa", Detalhe_Caixa.Valor_Detalhe)
         Layout.Filtro("Vendedor", Detalhe_Vendedor.Valor_Detalhe)

@@ -10,7 +10,8 @@ Imports S9_Utilitarios_Dados
 ''' manufacturer, searches 1 to 3 and supplier chosen (all when none), active ones unless Imprimir_Inativos, with
 ''' their stock in the branch (the effected entries less exits, Classe_ProdServ_Estoque): those above zero unless
 ''' Nao_Imprimir_Maior_Zero, those at or below zero with Imprimir_Menor_Igual_Zero, those below zero with
-''' Imprimir_Menor_Zero. Analitico lists them under their class, Sintetico adds them up per class.
+''' Imprimir_Menor_Zero, with the stock available (less the open reservations, Reservados) when asked and a supplier code
+''' for the product's with Utilizar_Outro_Tipo_Codigo_Produto. Analitico lists them under their class, Sintetico adds them up per class.
 ''' Pesquisar_Estoque reads them and raises Pesquisa_Concluida; Abrir_Relatorios prints them.
 ''' </summary>
 Public Class Classe_Estoque_Relatorio
@@ -52,6 +53,25 @@ Public Class Classe_Estoque_Relatorio
     Public Property Tipo_Relatorio As Tipo_Relatorios_Contas = Tipo_Relatorios_Contas.Analitico
     Public ReadOnly Property Lista_Ordem As String() = {Por_Nome, Por_Codigo}
     Public Property Ordem As String = Por_Nome
+
+    ''' <summary>The stock available (less the open reservations) is printed beside the stock.</summary>
+    Public Property Mostrar_Estoque_Disponivel As Boolean
+    ''' <summary>Trocar: the supplier code Tipo_Codigo_Trocar (1 to 6) is printed for the product's own.</summary>
+    Public Property Utilizar_Outro_Tipo_Codigo_Produto As Boolean
+    Public Property Tipo_Codigo_Trocar As Integer = 1
+
+    ''' <summary>
+    ''' What the open reservations of goods of the branch hold of each product: the items (not deleted) of its exit movements
+    ''' of the kind Reserva whose stock was neither effected nor undone, as the reserved products report reads them.
+    ''' </summary>
+    Public Shared Function Reservados(Itens As IQueryable(Of View_Movimento_Prod_Serv), Movimentos As IQueryable(Of View_Movimento_Pesquisa), Filial As Integer) As Dictionary(Of Integer, Decimal)
+        Dim Reserva = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Saida.Reserva))
+        Return (From M In Movimentos
+                Join I In Itens On I.Ordem_Movimento Equals M.Ordem_Movimento
+                Where M.Tipo = Reserva AndAlso Not M.Estoque_Efetivado AndAlso Not M.Desefetivado AndAlso Not I.Linha_Excluida AndAlso
+                      M.Ordem_Filial = Filial AndAlso I.Ordem_Prod_Serv.HasValue
+                Group I.Quantidade By Produto = I.Ordem_Prod_Serv.Value Into Quantidade = Sum()).ToDictionary(Function(R) R.Produto, Function(R) R.Quantidade)
+    End Function
 
     ''' <summary>The products read by the last search.</summary>
     Public Property Lista As New List(Of Linha_Estoque_Relatorio)
@@ -105,11 +125,16 @@ Public Class Classe_Estoque_Relatorio
                               ToDictionary(Function(S) S.Produto, Function(S) S.Saldo)
                 Dim Classes = Contexto.Set(Of Classes)().AsNoTracking().ToDictionary(Function(C) C.Ordem, Function(C) C.Nome)
                 Dim Lidos = Produtos.Select(Function(P) New With {P.Ordem, P.Codigo, P.Nome, P.Ordem_Classe}).ToList()
+                Dim Codigo = Classe_Inventario_Relatorio.Trocador(Contexto.Set(Of Prod_Serv)().AsNoTracking(), Lidos.Select(Function(P) P.Codigo), Utilizar_Outro_Tipo_Codigo_Produto, Tipo_Codigo_Trocar)
+                Dim Reservas = If(Mostrar_Estoque_Disponivel, Reservados(Contexto.Set(Of View_Movimento_Prod_Serv)(), Contexto.Set(Of View_Movimento_Pesquisa)(), Filial), New Dictionary(Of Integer, Decimal))
                 Dim Linhas = Lidos.Select(Function(P) New Linha_Estoque_Relatorio With {
-                                              .Ordem = P.Ordem, .Codigo = P.Codigo, .Nome = P.Nome,
+                                              .Ordem = P.Ordem, .Codigo = Codigo(P.Codigo), .Nome = P.Nome,
                                               .Classe = If(Classes.ContainsKey(P.Ordem_Classe), Classes(P.Ordem_Classe), ""),
                                               .Estoque = If(Saldos.ContainsKey(P.Ordem), Saldos(P.Ordem), 0D)}).
-                                   Where(Function(L) Imprime(L.Estoque))
+                                   Where(Function(L) Imprime(L.Estoque)).ToList()
+                For Each Linha In Linhas
+                    Linha.Disponivel = Linha.Estoque - If(Reservas.ContainsKey(Linha.Ordem), Reservas(Linha.Ordem), 0D)
+                Next
                 Lista = If(Ordem = Por_Codigo, Linhas.OrderBy(Function(L) L.Classe).ThenBy(Function(L) L.Codigo), Linhas.OrderBy(Function(L) L.Classe).ThenBy(Function(L) L.Nome)).ToList()
             End Using
         Catch ex As Exception
@@ -123,7 +148,7 @@ Public Class Classe_Estoque_Relatorio
     ''' <summary>The products added up per class, by class name.</summary>
     Public Shared Function Por_Classe(Linhas As IEnumerable(Of Linha_Estoque_Relatorio)) As List(Of Linha_Estoque_Relatorio)
         Return (From L In Linhas Group L By L.Classe Into Da_Classe = Group Order By Classe
-                Select New Linha_Estoque_Relatorio With {.Classe = Classe, .Estoque = Da_Classe.Sum(Function(X) X.Estoque)}).ToList()
+                Select New Linha_Estoque_Relatorio With {.Classe = Classe, .Estoque = Da_Classe.Sum(Function(X) X.Estoque), .Disponivel = Da_Classe.Sum(Function(X) X.Disponivel)}).ToList()
     End Function
 
     ''' <summary>Prints the products read (Lista): under their class, or one line per class; Logotipo is the branch's logo.</summary>
@@ -132,10 +157,12 @@ Public Class Classe_Estoque_Relatorio
         Dim Layout As New Modelo_Relatorio("Estoque" & If(Sintetico, " por Classe", ""))
         If Sintetico Then
             Layout.Coluna("Classe", "Classe").Coluna("Estoque", "Estoque", "N3", True)
+            If Mostrar_Estoque_Disponivel Then Layout.Coluna("Disponivel", "Disponível", "N3", True)
         Else
             Layout.Campo_Grupo = "Classe"
             Layout.Titulo_Grupo = "Classe: "
             Layout.Coluna("Codigo", "Código").Coluna("Nome", "Produto").Coluna("Estoque", "Estoque", "N3", True)
+            If Mostrar_Estoque_Disponivel Then Layout.Coluna("Disponivel", "Disponível", "N3", True)
         End If
         Layout.Cabecalho.Add(New Campo_Relatorio() With {.Text = Ambiente.Sistema.Nome_Empresa})
         Layout.Filtro("Filial", Detalhe_Filial.Valor_Detalhe)

@@ -47,6 +47,18 @@ Public Class Classe_Estoque_Varias_Filiais_Relatorio
     Public ReadOnly Property Lista_Tipos As Tipo_Relatorios_Contas() = {Tipo_Relatorios_Contas.Analitico, Tipo_Relatorios_Contas.Sintetico}
     Public Property Tipo_Relatorio As Tipo_Relatorios_Contas = Tipo_Relatorios_Contas.Analitico
 
+    ''' <summary>The products whose total stock is zero, below zero, or that are inactive are left out.</summary>
+    Public Property Nao_Imprimir_Zero As Boolean
+    Public Property Nao_Imprimir_Menor_Zero As Boolean
+    Public Property Nao_Imprimir_Inativos As Boolean = True
+    ''' <summary>The stock shown in each branch is what is available there (less its open reservations, Classe_Estoque_Relatorio.Reservados).</summary>
+    Public Property Mostrar_Estoque_Disponivel As Boolean
+    ''' <summary>The products by name or code; Trocar: the supplier code Tipo_Codigo_Trocar (1 to 6) for the product's own.</summary>
+    Public ReadOnly Property Lista_Ordem As String() = {"Nome", "Código"}
+    Public Property Ordem As String = "Nome"
+    Public Property Utilizar_Outro_Tipo_Codigo_Produto As Boolean
+    Public Property Tipo_Codigo_Trocar As Integer = 1
+
     ''' <summary>The products read by the last search, with the class each is under (Data unused).</summary>
     Public Property Lista As New List(Of Linha_Vendas_Varias_Filiais)
     Private _Classes As New Dictionary(Of String, String)
@@ -93,10 +105,11 @@ Public Class Classe_Estoque_Varias_Filiais_Relatorio
             Dim Entrada = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada))
             Dim Fornecedor = Chave_Filtro(Detalhe_Fornecedor), Classe = Chave_Filtro(Detalhe_Classe), Subclasse = Chave_Filtro(Detalhe_SubClasse), Grupo = Chave_Filtro(Detalhe_Grupo)
             Dim Familia = Chave_Filtro(Detalhe_Familia), Fabricante = Chave_Filtro(Detalhe_Fabricante), P1 = Chave_Filtro(Detalhe_Pesquisa1), P2 = Chave_Filtro(Detalhe_Pesquisa2), P3 = Chave_Filtro(Detalhe_Pesquisa3)
+            Dim Sem_Inativos = Nao_Imprimir_Inativos
             Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
                 Dim Fornecedores = Contexto.Set(Of Prod_Serv_Fornecedores)()
                 Dim Produtos = Contexto.Set(Of Prod_Serv)().AsNoTracking().
-                    Where(Function(P) Not P.Inativo AndAlso
+                    Where(Function(P) (Not Sem_Inativos OrElse Not P.Inativo) AndAlso
                                       (Classe = 0 OrElse P.Ordem_Classe = Classe) AndAlso (Subclasse = 0 OrElse P.Ordem_Subclasse = Subclasse) AndAlso
                                       (Grupo = 0 OrElse P.Ordem_Grupo = Grupo) AndAlso (Familia = 0 OrElse P.Ordem_Familia = Familia) AndAlso
                                       (Fabricante = 0 OrElse P.Ordem_Fabricante = Fabricante) AndAlso
@@ -108,11 +121,21 @@ Public Class Classe_Estoque_Varias_Filiais_Relatorio
                                   Where I.Estoque_Efetivado <> 0 AndAlso Not I.Linha_Excluida AndAlso I.Ordem_Prod_Serv.HasValue AndAlso Ordens.Contains(M.Ordem_Filial)
                                   Group I.Quantidade By Produto = I.Ordem_Prod_Serv.Value, M.Ordem_Filial, Entra = (M.Entrada_Saida = Entrada) Into Quantidade = Sum()).ToList()
                 Dim Estoque = Saldos(Efetivados.Select(Function(E) Tuple.Create(E.Produto, E.Ordem_Filial, E.Entra, E.Quantidade)))
+                If Mostrar_Estoque_Disponivel Then
+                    For Each Filial In Ordens
+                        For Each Reservado In Classe_Estoque_Relatorio.Reservados(Contexto.Set(Of View_Movimento_Prod_Serv)(), Contexto.Set(Of View_Movimento_Pesquisa)(), Filial)
+                            Dim Chave = Tuple.Create(Reservado.Key, Filial), Saldo As Decimal = 0
+                            Estoque.TryGetValue(Chave, Saldo)
+                            Estoque(Chave) = Saldo - Reservado.Value
+                        Next
+                    Next
+                End If
+                Dim Codigo = Classe_Inventario_Relatorio.Trocador(Contexto.Set(Of Prod_Serv)().AsNoTracking(), Produtos.Select(Function(P) P.Codigo), Utilizar_Outro_Tipo_Codigo_Produto, Tipo_Codigo_Trocar)
                 Dim Nomes_Classes = Contexto.Set(Of Classes)().AsNoTracking().ToDictionary(Function(C) C.Ordem, Function(C) C.Nome)
                 _Classes = New Dictionary(Of String, String)
                 Lista = New List(Of Linha_Vendas_Varias_Filiais)
-                For Each Produto In Produtos.OrderBy(Function(P) P.Nome)
-                    Dim Linha As New Linha_Vendas_Varias_Filiais With {.Codigo = Produto.Codigo, .Nome = Produto.Nome}
+                For Each Produto In Produtos.OrderBy(Function(P) If(Ordem = "Código", P.Codigo, P.Nome))
+                    Dim Linha As New Linha_Vendas_Varias_Filiais With {.Codigo = Codigo(Produto.Codigo), .Nome = Produto.Nome}
                     For i = 0 To Ordens.Count - 1
                         Dim Saldo As Decimal = 0
                         Estoque.TryGetValue(Tuple.Create(Produto.Ordem, Ordens(i)), Saldo)
@@ -120,7 +143,8 @@ Public Class Classe_Estoque_Varias_Filiais_Relatorio
                         Propriedade.SetValue(Linha, Saldo)
                         Linha.Total += Saldo
                     Next
-                    _Classes(Produto.Codigo) = If(Nomes_Classes.ContainsKey(Produto.Ordem_Classe), Nomes_Classes(Produto.Ordem_Classe), "")
+                    If (Nao_Imprimir_Zero AndAlso Linha.Total = 0) OrElse (Nao_Imprimir_Menor_Zero AndAlso Linha.Total < 0) Then Continue For
+                    _Classes(Linha.Codigo) = If(Nomes_Classes.ContainsKey(Produto.Ordem_Classe), Nomes_Classes(Produto.Ordem_Classe), "")
                     Lista.Add(Linha)
                 Next
             End Using

@@ -51,6 +51,14 @@ Public Class Classe_Estoque_Vendas_Relatorio
     Public ReadOnly Property Lista_Tipos As Tipos_Relatorio() = {Tipos_Relatorio.Estoque_E_Vendas, Tipos_Relatorio.Estoque, Tipos_Relatorio.Vendas}
     Public Property Tipo_Relatorio As Tipos_Relatorio = Tipos_Relatorio.Estoque_E_Vendas
 
+    ''' <summary>Lines whose total is above zero are left out (Não imprimir estoque/venda maior que zero).</summary>
+    Public Property Nao_Imprimir_Maior_Zero As Boolean
+    ''' <summary>The products by name or code; Trocar: the supplier code Tipo_Codigo_Trocar (1 to 6) for the product's own.</summary>
+    Public ReadOnly Property Lista_Ordem As String() = {"Nome", "Código"}
+    Public Property Ordem As String = "Nome"
+    Public Property Utilizar_Outro_Tipo_Codigo_Produto As Boolean
+    Public Property Tipo_Codigo_Trocar As Integer = 1
+
     ''' <summary>The sizes and colours registered, offered in the screen's lists.</summary>
     Public Property Tamanhos_Disponiveis As New List(Of Tamanhos)
     Public Property Cores_Disponiveis As New List(Of Cores)
@@ -138,7 +146,7 @@ Public Class Classe_Estoque_Vendas_Relatorio
             Select(Function(G) New With {G.Ordem_Prod_Serv, G.Ordem_Cor}).ToList().
             Where(Function(G) Ordens_Produtos.ContainsKey(G.Ordem_Prod_Serv.Value)).
             Select(Function(G) Tuple.Create(Ordens_Produtos(G.Ordem_Prod_Serv.Value), G.Ordem_Cor)).Distinct().
-            OrderBy(Function(L) L.Item1.Nome).ThenBy(Function(L) Nomes_Cores(L.Item2)).ToList()
+            OrderBy(Function(L) If(Ordem = "Código", L.Item1.Codigo, L.Item1.Nome)).ThenBy(Function(L) Nomes_Cores(L.Item2)).ToList()
         For Each L In Linhas
             If Tipo_Relatorio <> Tipos_Relatorio.Vendas Then Adicionar_Linha(Tabela, L.Item1, L.Item2, Nomes_Cores(L.Item2), Linha_Estoque, Estoque)
             If Tipo_Relatorio <> Tipos_Relatorio.Estoque Then Adicionar_Linha(Tabela, L.Item1, L.Item2, Nomes_Cores(L.Item2), Linha_Vendas, Vendas)
@@ -149,8 +157,12 @@ Public Class Classe_Estoque_Vendas_Relatorio
     Private Sub Adicionar_Linha(Tabela As DataTable, Produto As Prod_Serv, Ordem_Cor As Integer, Cor As String, Tipo As String,
                                 Quantidades As ILookup(Of Tuple(Of Integer, Integer, Integer), Decimal))
         Dim Linha = Tabela.NewRow()
-        Linha("Codigo") = Produto.Codigo
-        Linha("Produto") = Produto.Codigo & " - " & Produto.Nome
+        Dim Codigo = Produto.Codigo
+        If Utilizar_Outro_Tipo_Codigo_Produto AndAlso Not String.IsNullOrWhiteSpace(Classe_Inventario_Relatorio.Codigo_Fornecedor(Produto, Tipo_Codigo_Trocar)) Then
+            Codigo = Classe_Inventario_Relatorio.Codigo_Fornecedor(Produto, Tipo_Codigo_Trocar)
+        End If
+        Linha("Codigo") = Codigo
+        Linha("Produto") = Codigo & " - " & Produto.Nome
         Linha("Cor") = Cor
         Linha("Tipo") = Tipo
         Dim Total = 0D
@@ -160,6 +172,7 @@ Public Class Classe_Estoque_Vendas_Relatorio
             Total += Quantidade
         Next
         Linha("Total") = Total
+        If Nao_Imprimir_Maior_Zero AndAlso Total > 0 Then Exit Sub
         Tabela.Rows.Add(Linha)
     End Sub
 

@@ -6,5 +6,7 @@ Public Class Linha_Estoque_Relatorio
     Public Property Nome As String
     Public Property Classe As String
     Public Property Estoque As Decimal
+    ''' <summary>The stock less what open reservations hold (shown with Mostrar_Estoque_Disponivel).</summary>
+    Public Property Disponivel As Decimal
 
 End Class
