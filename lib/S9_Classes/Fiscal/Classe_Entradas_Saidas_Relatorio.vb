@@ -56,6 +56,70 @@ Public Class Classe_Entradas_Saidas_Relatorio
     Public Property Tipo_Relatorio_Entrada As String = "Resumido"
     Public Property Tipo_Relatorio_Saida As String = "Resumido"
 
+    ''' <summary>The date the period is of: the movement's, or the day its stock was effected (of entries and of exits).</summary>
+    Public ReadOnly Property Lista_Considerar_Data As String() = {"Data do movimento", "Efetivação do estoque"}
+    Public Property Considerar_Data_Entrada As String = "Data do movimento"
+    Public Property Considerar_Data_Saida As String = "Data do movimento"
+    ''' <summary>The order of the exits: by date, number, customer or the larger value first.</summary>
+    Public ReadOnly Property Lista_Ordenacao_Saida As String() = {"Data", "Sequência", "Cliente", "Valor"}
+    Public Property Ordenacao_Saida As String = "Data"
+    ''' <summary>The report by product takes the products and/or the services.</summary>
+    Public Property Produtos As Boolean = True
+    Public Property Servicos As Boolean = True
+    ''' <summary>Trocar: the supplier code Tipo_Codigo_Trocar (1 to 6) is printed for the product's own.</summary>
+    Public Property Utilizar_Outro_Tipo_Codigo_Produto As Boolean
+    Public Property Tipo_Codigo_Trocar As Integer = 1
+
+    ''' <summary>A choice of the fiscal tab (0: all; 1: the movements that have it; 2: those that have not).</summary>
+    Public Class Opcao_Fiscal
+        Public Property Ordem As Integer
+        Public Property Descricao As String
+    End Class
+
+    Private Shared Function Opcoes(Todos As String, Com As String, Sem As String) As Opcao_Fiscal()
+        Return {New Opcao_Fiscal With {.Ordem = 0, .Descricao = Todos}, New Opcao_Fiscal With {.Ordem = 1, .Descricao = Com}, New Opcao_Fiscal With {.Ordem = 2, .Descricao = Sem}}
+    End Function
+
+    ''' <summary>The fiscal tab: with or without a fiscal coupon (CF-e, NFC-e or ECF coupon not cancelled), a printed note
+    ''' (NF-e or model 1 numbered, not cancelled), a note model chosen, the stock effected, the finance effected.</summary>
+    Public ReadOnly Property Lista_Cupom_Fiscal As Opcao_Fiscal() = Opcoes("Todos", "Com cupom fiscal", "Sem cupom fiscal")
+    Public Property Cupom_Fiscal As Integer
+    Public ReadOnly Property Lista_Notas_Impressas As Opcao_Fiscal() = Opcoes("Todas", "Notas impressas", "Notas não impressas")
+    Public Property Notas_Impressas As Integer
+    Public ReadOnly Property Lista_Notas As Opcao_Fiscal() = Opcoes("Todos", "Com nota", "Sem nota")
+    Public Property Notas As Integer
+    Public ReadOnly Property Lista_Estoque As Opcao_Fiscal() = Opcoes("Todos", "Estoque efetivado", "Estoque não efetivado")
+    Public Property Estoque As Integer
+    Public ReadOnly Property Lista_Financeiro As Opcao_Fiscal() = Opcoes("Todos", "Financeiro efetivado", "Financeiro não efetivado")
+    Public Property Financeiro As Integer
+
+    ''' <summary>The movements of the fiscal tab's choices, Documentos being their fiscal documents.</summary>
+    Public Function Filtrar_Fiscais(Consulta As IQueryable(Of Movimento), Documentos As IQueryable(Of Movimento_Documentos_Fiscais)) As IQueryable(Of Movimento)
+        Dim Cupons = {"2D", "59", "65"}, Modelos_Nota = {"55", "01", "1"}
+        If Cupom_Fiscal <> 0 Then
+            Dim Com = Cupom_Fiscal = 1
+            Consulta = Consulta.Where(Function(M) Documentos.Any(Function(D) D.Ordem_Movimento = M.Ordem AndAlso Cupons.Contains(D.Modelo) AndAlso Not D.Documento_Cancelado) = Com)
+        End If
+        If Notas_Impressas <> 0 Then
+            Dim Com = Notas_Impressas = 1
+            Consulta = Consulta.Where(Function(M) Documentos.Any(Function(D) D.Ordem_Movimento = M.Ordem AndAlso Modelos_Nota.Contains(D.Modelo) AndAlso D.Numero <> "" AndAlso
+                                                                               Not D.Documento_Cancelado) = Com)
+        End If
+        If Notas <> 0 Then
+            Dim Com = Notas = 1
+            Consulta = Consulta.Where(Function(M) (M.Modelo_Nota IsNot Nothing AndAlso M.Modelo_Nota <> "") = Com)
+        End If
+        If Estoque <> 0 Then
+            Dim Com = Estoque = 1
+            Consulta = Consulta.Where(Function(M) (M.Efetivado_Estoque.HasValue AndAlso M.Efetivado_Estoque.Value) = Com)
+        End If
+        If Financeiro <> 0 Then
+            Dim Com = Financeiro = 1
+            Consulta = Consulta.Where(Function(M) M.Efetivado_Financeiro = Com)
+        End If
+        Return Consulta
+    End Function
+
     ''' <summary>The operations whose movements the report takes (none: all).</summary>
     Public ReadOnly Property Lista_Operacoes_Selecionadas As New ObservableCollection(Of Operacoes)
 
@@ -120,9 +184,11 @@ Public Class Classe_Entradas_Saidas_Relatorio
         Dim Ordem_Prod_Serv As Integer = CInt(If(Detalhe_Prod_Serv.Valor_Salvar, 0))
         Dim Seq As Integer = Sequencia
         Dim Ordens_Operacoes As List(Of Integer) = Lista_Operacoes_Selecionadas.Select(Function(O) O.Ordem).ToList()
+        Dim Pela_Efetivacao = If(Entradas, Considerar_Data_Entrada, Considerar_Data_Saida) = "Efetivação do estoque"
         Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
-            Dim Consulta = Contexto.Set(Of Movimento)().AsNoTracking().
-                Where(Function(M) M.Entrada_Saida = Tipo AndAlso M.Ordem_Filial = Ordem_Filial AndAlso M.Data >= Inicio AndAlso M.Data < Fim)
+            Dim Consulta = Filtrar_Fiscais(Contexto.Set(Of Movimento)().AsNoTracking(), Contexto.Set(Of Movimento_Documentos_Fiscais)()).
+                Where(Function(M) M.Entrada_Saida = Tipo AndAlso M.Ordem_Filial = Ordem_Filial AndAlso
+                                  If(Pela_Efetivacao, M.Data_Passou_Efetivacao_Estoque, M.Data) >= Inicio AndAlso If(Pela_Efetivacao, M.Data_Passou_Efetivacao_Estoque, M.Data) < Fim)
             If Ordem_Cli_For <> 0 Then Consulta = Consulta.Where(Function(M) M.Ordem_Cli_For = Ordem_Cli_For)
             If Seq <> 0 Then Consulta = Consulta.Where(Function(M) M.Sequencia = Seq)
             ' The movement's operation is read from the search view (the movement's Natureza_Movimento is the addressee's kind).
@@ -134,12 +200,19 @@ Public Class Classe_Entradas_Saidas_Relatorio
             End If
             Dim Pessoas = Contexto.Set(Of Cli_For)()
             Dim Lista_Operacoes = Contexto.Set(Of Operacoes)()
-            Return Consulta.OrderBy(Function(M) M.Data).ThenBy(Function(M) M.Sequencia).
+            Dim Linhas = Consulta.OrderBy(Function(M) M.Data).ThenBy(Function(M) M.Sequencia).
                 Select(Function(M) New Linha_Entradas_Saidas_Relatorio With {
                     .Ordem_Movimento = M.Ordem, .Sequencia = M.Sequencia, .Data = M.Data, .Ordem_Cli_For = M.Ordem_Cli_For,
                     .Nome_Cli_For = Pessoas.Where(Function(C) C.Ordem = M.Ordem_Cli_For).Select(Function(C) C.Nome).FirstOrDefault(),
                     .Natureza = Lista_Operacoes.Where(Function(O) Vistas.Any(Function(V) V.Ordem_Movimento = M.Ordem AndAlso V.Ordem_Operacao = O.Ordem)).Select(Function(O) O.Nome).FirstOrDefault(),
                     .Valor_Total = M.Preco_Final_Somado}).ToList()
+            If Entradas Then Return Linhas
+            Select Case Ordenacao_Saida
+                Case "Sequência" : Return Linhas.OrderBy(Function(L) L.Sequencia).ToList()
+                Case "Cliente" : Return Linhas.OrderBy(Function(L) L.Nome_Cli_For).ThenBy(Function(L) L.Data).ToList()
+                Case "Valor" : Return Linhas.OrderByDescending(Function(L) L.Valor_Total).ToList()
+            End Select
+            Return Linhas
         End Using
     End Function
 
@@ -152,16 +225,21 @@ Public Class Classe_Entradas_Saidas_Relatorio
         Dim Ordens = Lista.Select(Function(L) L.Ordem_Movimento).ToList()
         Dim Ordem_Prod_Serv As Integer = CInt(If(Detalhe_Prod_Serv.Valor_Salvar, 0))
         Dim Movimentos = Lista.ToDictionary(Function(L) L.Ordem_Movimento)
+        Dim Posicao = Lista.Select(Function(L, I) New With {L.Ordem_Movimento, I}).ToDictionary(Function(X) X.Ordem_Movimento, Function(X) X.I)
+        Dim Servico = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Servico))
+        Dim Com_Produtos = Produtos, Com_Servicos = Servicos
         Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Itens = Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking().
-                Where(Function(I) Ordens.Contains(I.Ordem_Movimento) AndAlso (Ordem_Prod_Serv = 0 OrElse I.Ordem_Prod_Serv = Ordem_Prod_Serv)).ToList()
-            Lista = Itens.OrderBy(Function(I) Movimentos(I.Ordem_Movimento).Data).ThenBy(Function(I) Movimentos(I.Ordem_Movimento).Sequencia).ThenBy(Function(I) I.Numero_Linha).
+                Where(Function(I) Ordens.Contains(I.Ordem_Movimento) AndAlso (Ordem_Prod_Serv = 0 OrElse I.Ordem_Prod_Serv = Ordem_Prod_Serv) AndAlso
+                                  If(I.Tipo = Servico, Com_Servicos, Com_Produtos)).ToList()
+            Dim Codigo = Classe_Inventario_Relatorio.Trocador(Contexto.Set(Of Prod_Serv)().AsNoTracking(), Itens.Select(Function(I) I.Codigo), Utilizar_Outro_Tipo_Codigo_Produto, Tipo_Codigo_Trocar)
+            Lista = Itens.OrderBy(Function(I) Posicao(I.Ordem_Movimento)).ThenBy(Function(I) I.Numero_Linha).
                 Select(Function(I)
                            Dim M = Movimentos(I.Ordem_Movimento)
                            Return New Linha_Entradas_Saidas_Relatorio With {
                                .Ordem_Movimento = M.Ordem_Movimento, .Sequencia = M.Sequencia, .Data = M.Data, .Ordem_Cli_For = M.Ordem_Cli_For,
                                .Nome_Cli_For = M.Nome_Cli_For, .Natureza = M.Natureza, .Valor_Total = M.Valor_Total,
-                               .Codigo_Prod_Serv = I.Codigo, .Nome_Prod_Serv = I.Nome, .Quantidade = I.Quantidade,
+                               .Codigo_Prod_Serv = Codigo(I.Codigo), .Nome_Prod_Serv = I.Nome, .Quantidade = I.Quantidade,
                                .Preco_Unitario = I.Preco_Unitario, .Preco_Total = I.Preco_Total_Com_Desconto}
                        End Function).ToList()
         End Using
