@@ -77,6 +77,7 @@ Public Class PlainScreen
         _Tela_Pai = Tela_Pai
         ' The report controller is the parent's own instance, not a copy made here.
         Controlador_Relatorio = Tela_Pai.Controlador_Contagem.Controlador_Relatorio
+        DataContext = Controlador_Relatorio
 
 
     End Sub

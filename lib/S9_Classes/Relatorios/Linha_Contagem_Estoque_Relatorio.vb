@@ -5,4 +5,6 @@ Public Class Linha_Contagem_Estoque_Relatorio
     Public Property Qtde_Existente As Decimal
     Public Property Qtde_Digitada As Decimal
     Public Property Diferenca As Decimal
+    ''' <summary>The difference valued at the product's unit value in the table chosen.</summary>
+    Public Property Valor_Diferenca As Decimal
 End Class
