@@ -91,6 +91,8 @@ Public Class Classe_Inventario_Relatorio
     Public Property Imprimir_Produtos_Conforme_Nota_Fiscal As Boolean
     Public Property Relatorio_Layout_3_Ultimas_Compras As Boolean
     Public Property Relatorio_Layout_Ultima_Compra As Boolean
+    ''' <summary>The analytic report prints the products under their class (else in one list).</summary>
+    Public Property Imprimir_Agrupado As Boolean = True
 
     Private _Utilizar_Outro_Tipo_Codigo_Produto As Boolean
     ''' <summary>The supplier code Tipo_Codigo_Trocar (1 to 6) is printed instead of the product's own code.</summary>
@@ -268,7 +270,7 @@ Public Class Classe_Inventario_Relatorio
         If Por_Classe_Rel Then
             Layout.Coluna("Classe", "Classe").Coluna("Estoque", "Estoque", "N3", True).Coluna("Valor_Total", "Valor total", "N2", True)
         Else
-            Layout.Campo_Grupo = "Classe"
+            If Imprimir_Agrupado Then Layout.Campo_Grupo = "Classe"
             Layout.Titulo_Grupo = "Classe: "
             Layout.Coluna("Codigo", "Código").Coluna("Nome", "Produto").Coluna("Estoque", "Estoque", "N3", True).
                 Coluna("Valor_Unitario", "Valor unitário", "N2").Coluna("Valor_Total", "Valor total", "N2", True)

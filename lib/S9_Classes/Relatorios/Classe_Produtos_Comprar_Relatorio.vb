@@ -72,6 +72,9 @@ Public Class Classe_Produtos_Comprar_Relatorio
     End Property
     ''' <summary>By stock (1), name (2), what lacks to the ideal (3) or quantity to buy (4).</summary>
     Public Property Ordem As Integer = 2
+    ''' <summary>The kinds and orders the screen lists (the ids of Id_Tipo_Relatorio and Ordem with their names).</summary>
+    Public ReadOnly Property Lista_Tipos_Relatorio As New Dictionary(Of Integer, String) From {{1, "Sintético"}, {2, "Analítico"}}
+    Public ReadOnly Property Lista_Ordens As New Dictionary(Of Integer, String) From {{1, "Físico"}, {2, "Descrição"}, {3, "Ab. Ideal"}, {4, "Quant"}}
 
     ''' <summary>The products read by the last search.</summary>
     Public Property Lista As New List(Of Linha_Produto_Comprar)
