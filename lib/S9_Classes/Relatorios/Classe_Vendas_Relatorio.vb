@@ -52,6 +52,31 @@ Public Class Classe_Vendas_Relatorio
     ''' <summary>The items (or serial numbers) read by the last search.</summary>
     Public Property Lista As New List(Of Linha_Venda_Relatorio)
 
+    ''' <summary>Each item (Analítico) or one line per product of each operation (Sintético), in the order chosen under each operation.</summary>
+    Public ReadOnly Property Lista_Tipos As String() = {"Analítico", "Sintético"}
+    Public Property Tipo As String = "Analítico"
+    Public ReadOnly Property Lista_Ordem As String() = {"Data", "Cliente", "Produto", "Total"}
+    Public Property Ordem As String = "Data"
+    ''' <summary>Trocar: the supplier code Tipo_Codigo_Trocar (1 to 6) is printed for the product's own.</summary>
+    Public Property Utilizar_Outro_Tipo_Codigo_Produto As Boolean
+    Public Property Tipo_Codigo_Trocar As Integer = 1
+
+    ''' <summary>The lines printed: the items read in the order chosen, or one line per product of each operation adding them up.</summary>
+    Public Function Montar_Linhas(Itens As IEnumerable(Of Linha_Venda_Relatorio)) As List(Of Linha_Venda_Relatorio)
+        If Tipo = "Sintético" Then
+            Itens = Itens.GroupBy(Function(L) New With {Key L.Operacao, Key L.Codigo, Key L.Produto}).
+                Select(Function(G) New Linha_Venda_Relatorio With {.Operacao = G.Key.Operacao, .Codigo = G.Key.Codigo, .Produto = G.Key.Produto,
+                                                                   .Quantidade = G.Sum(Function(L) L.Quantidade), .Total = G.Sum(Function(L) L.Total)})
+        End If
+        Dim Por_Operacao = Itens.OrderBy(Function(L) L.Operacao)
+        Select Case Ordem
+            Case "Cliente" : Return Por_Operacao.ThenBy(Function(L) L.Cliente).ThenBy(Function(L) L.Data).ToList()
+            Case "Produto" : Return Por_Operacao.ThenBy(Function(L) L.Produto).ThenBy(Function(L) L.Data).ToList()
+            Case "Total" : Return Por_Operacao.ThenByDescending(Function(L) L.Total).ToList()
+        End Select
+        Return Por_Operacao.ThenBy(Function(L) L.Data).ThenBy(Function(L) L.Sequencia).ToList()
+    End Function
+
 
     ''' <summary>Dates required, the final one not before the first; a branch typed that names no branch is refused.</summary>
     Private Sub Validar()
@@ -107,7 +132,11 @@ Public Class Classe_Vendas_Relatorio
                                                                                      .Cliente = I.Cliente_Nome, .Codigo = I.Codigo, .Produto = I.Nome,
                                                                                      .Quantidade = I.Quantidade, .Total = I.Preco_Total_Com_Desconto}).ToList()
                 End If
-                Lista = Lista.OrderBy(Function(L) L.Operacao).ThenBy(Function(L) L.Data).ThenBy(Function(L) L.Sequencia).ToList()
+                Dim Codigo_Trocado = Classe_Inventario_Relatorio.Trocador(Contexto.Set(Of Prod_Serv)().AsNoTracking(), Lista.Select(Function(L) L.Codigo), Utilizar_Outro_Tipo_Codigo_Produto, Tipo_Codigo_Trocar)
+                For Each Linha In Lista
+                    Linha.Codigo = Codigo_Trocado(Linha.Codigo)
+                Next
+                Lista = Montar_Linhas(Lista)
             End Using
         Catch ex As Exception
             Erro = ex
@@ -123,8 +152,8 @@ Public Class Classe_Vendas_Relatorio
         Dim Layout As New Modelo_Relatorio(If(Series, "Vendas de Séries", "Tipos de Venda"))
         Layout.Campo_Grupo = "Operacao"
         Layout.Titulo_Grupo = "Operação: "
-        Layout.Coluna("Data", "Data", "dd/MM/yyyy").Coluna("Sequencia", "Venda").Coluna("Cliente", "Cliente").
-            Coluna("Codigo", "Código").Coluna("Produto", "Produto")
+        If Tipo <> "Sintético" Then Layout.Coluna("Data", "Data", "dd/MM/yyyy").Coluna("Sequencia", "Venda").Coluna("Cliente", "Cliente")
+        Layout.Coluna("Codigo", "Código").Coluna("Produto", "Produto")
         If Series Then Layout.Coluna("Serie", "Série")
         Layout.Coluna("Quantidade", "Quantidade", "N3", True).Coluna("Total", "Total", "N2", True)
         Layout.Cabecalho.Add(New Campo_Relatorio() With {.Text = Ambiente.Sistema.Nome_Empresa})
