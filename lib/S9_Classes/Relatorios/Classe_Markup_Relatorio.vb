@@ -33,6 +33,11 @@ Public Class Classe_Markup_Relatorio
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
             Lista = Consultar(Contexto.Set(Of Prod_Serv)().AsNoTracking(), Contexto.Set(Of Prod_Serv_Filial)().Where(Function(F) F.Ordem_Filial = Filial),
                               Contexto.Set(Of Prod_Serv_Precos)(), Contexto.Set(Of Prod_Serv_Fornecedores)())
+            Dim Filtros = Controlador_Classe_Markup_Relatorio_Filtros
+            Dim Codigo = Classe_Inventario_Relatorio.Trocador(Contexto.Set(Of Prod_Serv)().AsNoTracking(), Lista.Select(Function(L) L.Codigo), Filtros.Utilizar_Outro_Tipo_Codigo_Produto, Filtros.Tipo_Codigo_Trocar)
+            For Each Linha In Lista
+                Linha.Codigo = Codigo(Linha.Codigo)
+            Next
         End Using
         If Lista.Count = 0 Then Throw New Lista_Esta_Vazia("Markup", "Nenhum produto foi encontrado com os filtros escolhidos.")
     End Sub

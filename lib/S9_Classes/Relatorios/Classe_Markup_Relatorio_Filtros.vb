@@ -61,6 +61,9 @@ Public Class Classe_Markup_Relatorio_Filtros
     Public Property Data_Cadastro_Final As Date?
     Public Property Servicos As Boolean
     Public Property Inativos As Boolean
+    ''' <summary>Troca de código: the supplier code Tipo_Codigo_Trocar (1 to 6) is printed for the product's own.</summary>
+    Public Property Utilizar_Outro_Tipo_Codigo_Produto As Boolean
+    Public Property Tipo_Codigo_Trocar As Integer = 1
 
     Public Property chk_Cores As Boolean
     Public Property Valor1 As Decimal

@@ -15,17 +15,27 @@ Public Class Classe_Saldos_Creditos_Relatorio
     Public ReadOnly Property Detalhe_Filial As New Detalhes_Sub_Tabela(Of Filiais)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
     Public Property Tela_Relatorio As Tela_De_Origem
 
+    ''' <summary>The balances by the larger first, by name or by code.</summary>
+    Public ReadOnly Property Lista_Ordem As String() = {"Saldo", "Nome", "Código"}
+    Public Property Ordem As String = "Saldo"
+
     ''' <summary>The balances read by the last report.</summary>
     Public Property Linhas As New List(Of Linha_Saldo_Credito)
 
-    ''' <summary>The open balance of each customer/supplier from its credit accounts (value less paid), those with nothing left out, the largest first.</summary>
-    Public Shared Function Saldos(Creditos As IEnumerable(Of Tuple(Of Cli_For, Financeiro_Contas))) As List(Of Linha_Saldo_Credito)
-        Return (From C In Creditos
+    ''' <summary>
+    ''' The open balance of each customer/supplier from its credit accounts (value less paid, each account once however
+    ''' many credit entries name it), those with nothing left out, the largest first (else by Ordenar_Por: name or code).
+    ''' </summary>
+    Public Shared Function Saldos(Creditos As IEnumerable(Of Tuple(Of Cli_For, Financeiro_Contas)), Optional Ordenar_Por As String = "Saldo") As List(Of Linha_Saldo_Credito)
+        Dim Linhas = (From C In Creditos.GroupBy(Function(X) X.Item2.Ordem).Select(Function(G) G.First())
                 Group C By C.Item1.Ordem Into Do_Cli_For = Group
                 Let Pessoa = Do_Cli_For.First().Item1
                 Select New Linha_Saldo_Credito With {.Codigo = Pessoa.Codigo, .Nome = Pessoa.Nome, .Creditos = Do_Cli_For.Count(),
                                                      .Saldo = Do_Cli_For.Sum(Function(X) X.Item2.Valor_Total - X.Item2.Valor_Pago)}).
-               Where(Function(L) L.Saldo > 0).OrderByDescending(Function(L) L.Saldo).ThenBy(Function(L) L.Nome).ToList()
+               Where(Function(L) L.Saldo > 0)
+        If Ordenar_Por = "Nome" Then Return Linhas.OrderBy(Function(L) L.Nome).ToList()
+        If Ordenar_Por = "Código" Then Return Linhas.OrderBy(Function(L) L.Codigo).ToList()
+        Return Linhas.OrderByDescending(Function(L) L.Saldo).ThenBy(Function(L) L.Nome).ToList()
     End Function
 
     ''' <summary>Reads the open credits of the branch and opens their report.</summary>
@@ -38,7 +48,7 @@ Public Class Classe_Saldos_Creditos_Relatorio
                          Join P In Contexto.Set(Of Cli_For)() On V.Ordem_Cli_For Equals P.Ordem
                          Where (Filial = 0 OrElse V.Ordem_Filial = Filial) AndAlso C.Situacao = Aberto
                          Select P, C).ToList()
-            Linhas = Saldos(Lidos.Select(Function(L) Tuple.Create(L.P, L.C)))
+            Linhas = Saldos(Lidos.Select(Function(L) Tuple.Create(L.P, L.C)), Ordem)
         End Using
         Dim Layout As New Modelo_Relatorio("Saldos de Crédito")
         Layout.Coluna("Codigo", "Código").Coluna("Nome", "Nome").Coluna("Creditos", "Créditos", "N0").Coluna("Saldo", "Saldo", "N2", True)

@@ -38,6 +38,10 @@ Public Class Classe_Vendas_Por_Cliente_Relatorio
         End Set
     End Property
 
+    ''' <summary>The customers' order: the largest total first (the shares summed down in that order), by name or by code.</summary>
+    Public ReadOnly Property Lista_Ordenacao As String() = {"Total", "Nome", "Código"}
+    Public Property Ordenacao As String = "Total"
+
     ''' <summary>The customers read by the last search, the largest first.</summary>
     Public Property Linhas As New List(Of Linha_Vendas_Cliente)
     ''' <summary>The sales read by the last search (the analytic report lists them).</summary>
@@ -109,7 +113,10 @@ Public Class Classe_Vendas_Por_Cliente_Relatorio
 
     ''' <summary>The lines of the report from the sales read and their customers.</summary>
     Protected Overridable Function Totalizar(Clientes As Dictionary(Of Integer, Cli_For)) As List(Of Linha_Vendas_Cliente)
-        Return Totalizar_Por_Cliente(Vendas, Clientes)
+        Dim Por_Cliente = Totalizar_Por_Cliente(Vendas, Clientes)
+        If Ordenacao = "Nome" Then Return Por_Cliente.OrderBy(Function(L) L.Nome).ToList()
+        If Ordenacao = "Código" Then Return Por_Cliente.OrderBy(Function(L) L.Codigo).ToList()
+        Return Por_Cliente
     End Function
 
     ''' <summary>Reads the sales of the filters by customer; Pesquisa_Concluida follows (with the error, if any).</summary>
