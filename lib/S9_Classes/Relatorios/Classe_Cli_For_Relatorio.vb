@@ -91,6 +91,8 @@ Public Class Classe_Cli_For_Relatorio
     ''' <summary>Only the customers who bought in this period (and in the branch Detalhe_Filial_Clientes_Que_Compram).</summary>
     Public Property Data_Compraram_Inicial As Date?
     Public Property Data_Compraram_Final As Date?
+    ''' <summary>The period chooses the customers who did not buy in it (Não) instead of those who did.</summary>
+    Public Property Nao_Compraram As Boolean
 
     ''' <summary>The registers read by the last search.</summary>
     Public Property Lista As New List(Of Linha_Cli_For_Relatorio)
@@ -148,9 +150,9 @@ Public Class Classe_Cli_For_Relatorio
                 If Estado <> "" Then Consulta = Consulta.Where(Function(C) C.Estado = Estado)
                 If Prospeccao Then Consulta = Consulta.Where(Function(C) Not Saidas.Any(Function(M) M.Ordem_Cli_For = C.Ordem))
                 If Compra_Inicio.HasValue Then
-                    Dim Inicio = Compra_Inicio.Value.Date, Fim = Compra_Fim.Value
+                    Dim Inicio = Compra_Inicio.Value.Date, Fim = Compra_Fim.Value, Compraram = Not Nao_Compraram
                     Consulta = Consulta.Where(Function(C) Saidas.Any(Function(M) M.Ordem_Cli_For = C.Ordem AndAlso M.Data >= Inicio AndAlso M.Data < Fim AndAlso
-                                                                         (Filial_Compra = 0 OrElse M.Ordem_Filial = Filial_Compra)))
+                                                                         (Filial_Compra = 0 OrElse M.Ordem_Filial = Filial_Compra)) = Compraram)
                 End If
                 Dim Lidos = Consulta.Select(Function(C) New With {C.Ordem, C.Codigo, C.Nome, C.Status, C.Bloqueado, C.CPF, C.CNPJ, C.Endereco, C.Numero, C.Bairro,
                                                                    C.Cidade, C.Estado, C.CEP, C.Limite_Credito}).ToList()
@@ -213,7 +215,7 @@ Public Class Classe_Cli_For_Relatorio
         Modelo.Filtro("Grupo de Mala Direta", Detalhe_Grupo_Mala.Valor_Detalhe)
         Modelo.Filtro("Cidade", Valor_Cidade)
         Modelo.Filtro("Estado", Valor_Estado)
-        If Data_Compraram_Inicial.HasValue Then Modelo.Filtro("Compraram de", Data_Compraram_Inicial.Value.ToString("dd/MM/yyyy") & " a " & Data_Compraram_Final.Value.ToString("dd/MM/yyyy"))
+        If Data_Compraram_Inicial.HasValue Then Modelo.Filtro(If(Nao_Compraram, "Não compraram de", "Compraram de"), Data_Compraram_Inicial.Value.ToString("dd/MM/yyyy") & " a " & Data_Compraram_Final.Value.ToString("dd/MM/yyyy"))
         Relatorio.Aplica_Imagem(Modelo.Imagem, Modelo.Imagem.Location, Modelo.Imagem.Size)
         Relatorio.Abrir(Lista, Modelo)
     End Sub

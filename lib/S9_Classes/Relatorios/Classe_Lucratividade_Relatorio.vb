@@ -61,6 +61,36 @@ Public Class Classe_Lucratividade_Relatorio
     Public ReadOnly Property Lista_Agrupamentos As Agrupamentos() = {Agrupamentos.Classe, Agrupamentos.Subclasse, Agrupamentos.Grupo, Agrupamentos.Familia,
                                                                      Agrupamentos.Fabricante, Agrupamentos.Produto, Agrupamentos.Vendedor}
     Public Property Agrupar_Por As Agrupamentos = Agrupamentos.Classe
+    ''' <summary>The cost is the cost price (CMV) or the average cost (CMMV): Tabela_Custo by the screen's two choices.</summary>
+    Public Property Custo_CMV As Boolean
+        Get
+            Return Tabela_Custo = Tabelas_Custo.Preco_Custo
+        End Get
+        Set(value As Boolean)
+            If value Then Tabela_Custo = Tabelas_Custo.Preco_Custo
+        End Set
+    End Property
+    Public Property Custo_CMMV As Boolean
+        Get
+            Return Tabela_Custo = Tabelas_Custo.Custo_Medio
+        End Get
+        Set(value As Boolean)
+            If value Then Tabela_Custo = Tabelas_Custo.Custo_Medio
+        End Set
+    End Property
+    ''' <summary>The groups by profit (the most profitable first), sales, margin or name.</summary>
+    Public ReadOnly Property Lista_Ordem As String() = {"Lucro", "Venda", "Margem", "Nome"}
+    Public Property Ordem As String = "Lucro"
+
+    ''' <summary>The lines in the order chosen.</summary>
+    Public Function Ordenar(Linhas As IEnumerable(Of Linha_Lucratividade)) As List(Of Linha_Lucratividade)
+        Select Case Ordem
+            Case "Venda" : Return Linhas.OrderByDescending(Function(L) L.Venda).ThenBy(Function(L) L.Grupo).ToList()
+            Case "Margem" : Return Linhas.OrderByDescending(Function(L) L.Margem).ThenBy(Function(L) L.Grupo).ToList()
+            Case "Nome" : Return Linhas.OrderBy(Function(L) L.Grupo).ToList()
+        End Select
+        Return Linhas.OrderByDescending(Function(L) L.Lucro).ThenBy(Function(L) L.Grupo).ToList()
+    End Function
 
     ''' <summary>The groups read by the last search, the most profitable first.</summary>
     Public Property Lista As New List(Of Linha_Lucratividade)
@@ -129,20 +159,20 @@ Public Class Classe_Lucratividade_Relatorio
                 Case Agrupamentos.Vendedor : Nomes = Contexto.Set(Of Funcionarios)().AsNoTracking().ToDictionary(Function(X) X.Ordem, Function(X) X.Codigo & " - " & X.Apelido)
                 Case Else : Nomes = Itens.GroupBy(Function(X) X.Produto).ToDictionary(Function(X) X.Key, Function(X) X.First().Codigo & " - " & X.First().Nome)
             End Select
-            Lista = Agrupar(Itens.Select(Function(I)
-                                             Dim Ordem As Integer
+            Lista = Ordenar(Agrupar(Itens.Select(Function(I)
+                                             Dim Chave As Integer
                                              Select Case Agrupar_Por
-                                                 Case Agrupamentos.Classe : Ordem = I.Ordem_Classe
-                                                 Case Agrupamentos.Subclasse : Ordem = I.Ordem_Subclasse
-                                                 Case Agrupamentos.Grupo : Ordem = I.Ordem_Grupo
-                                                 Case Agrupamentos.Familia : Ordem = I.Ordem_Familia
-                                                 Case Agrupamentos.Fabricante : Ordem = I.Ordem_Fabricante
-                                                 Case Agrupamentos.Vendedor : Ordem = I.Ordem_Vendedor1
-                                                 Case Else : Ordem = I.Produto
+                                                 Case Agrupamentos.Classe : Chave = I.Ordem_Classe
+                                                 Case Agrupamentos.Subclasse : Chave = I.Ordem_Subclasse
+                                                 Case Agrupamentos.Grupo : Chave = I.Ordem_Grupo
+                                                 Case Agrupamentos.Familia : Chave = I.Ordem_Familia
+                                                 Case Agrupamentos.Fabricante : Chave = I.Ordem_Fabricante
+                                                 Case Agrupamentos.Vendedor : Chave = I.Ordem_Vendedor1
+                                                 Case Else : Chave = I.Produto
                                              End Select
-                                             Return Tuple.Create(If(Nomes.ContainsKey(Ordem), Nomes(Ordem), "Sem " & JaltaRio_Funcoes.Ex_Enumeradores.Ler_Nome(Agrupar_Por).ToLower()),
+                                             Return Tuple.Create(If(Nomes.ContainsKey(Chave), Nomes(Chave), "Sem " & JaltaRio_Funcoes.Ex_Enumeradores.Ler_Nome(Agrupar_Por).ToLower()),
                                                                  I.Quantidade, I.Preco_Total_Com_Desconto, If(I.Custo, 0D))
-                                         End Function))
+                                         End Function)))
         End Using
         RaiseEvent Pesquisa_Concluida(Me, New Pesquisa_ConcluidaEventArgs(Lista.Count, Lista, Nothing))
     End Sub
