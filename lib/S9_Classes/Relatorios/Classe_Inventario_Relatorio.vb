@@ -91,6 +91,8 @@ Public Class Classe_Inventario_Relatorio
     Public Property Imprimir_Produtos_Conforme_Nota_Fiscal As Boolean
     Public Property Relatorio_Layout_3_Ultimas_Compras As Boolean
     Public Property Relatorio_Layout_Ultima_Compra As Boolean
+    ''' <summary>The analytic report prints the products under their class (else in one list).</summary>
+    Public Property Imprimir_Agrupado As Boolean = True
 
     Private _Utilizar_Outro_Tipo_Codigo_Produto As Boolean
     ''' <summary>The supplier code Tipo_Codigo_Trocar (1 to 6) is printed instead of the product's own code.</summary>
@@ -173,7 +175,24 @@ Public Class Classe_Inventario_Relatorio
     ''' <summary>The code printed for the product: its own or the supplier code chosen.</summary>
     Private Function Codigo_Impresso(P As Prod_Serv) As String
         If Not Utilizar_Outro_Tipo_Codigo_Produto Then Return P.Codigo
-        Return {P.Cod_Fornec1, P.Cod_Fornec2, P.Cod_Fornec3, P.Cod_Fornec4, P.Cod_Fornec5, P.Cod_Fornec6}(Math.Min(Math.Max(Tipo_Codigo_Trocar, 1), 6) - 1)
+        Return Codigo_Fornecedor(P, Tipo_Codigo_Trocar)
+    End Function
+
+    ''' <summary>The supplier code Tipo (1 to 6) of the product, which the reports' "Apresentar" choice prints instead of its own.</summary>
+    Public Shared Function Codigo_Fornecedor(P As Prod_Serv, Tipo As Integer) As String
+        Return {P.Cod_Fornec1, P.Cod_Fornec2, P.Cod_Fornec3, P.Cod_Fornec4, P.Cod_Fornec5, P.Cod_Fornec6}(Math.Min(Math.Max(Tipo, 1), 6) - 1)
+    End Function
+
+    ''' <summary>
+    ''' What the reports' "Trocar"/"Apresentar" choice prints for a product code: with Trocar, the supplier code Tipo (1 to 6)
+    ''' of the product of that code among Codigos (read from Produtos), its own code when it has none; else the code itself.
+    ''' </summary>
+    Public Shared Function Trocador(Produtos As IQueryable(Of Prod_Serv), Codigos As IEnumerable(Of String), Trocar As Boolean, Tipo As Integer) As Func(Of String, String)
+        If Not Trocar Then Return Function(Codigo) Codigo
+        Dim Lista = Codigos.Where(Function(C) C IsNot Nothing).Distinct().ToList()
+        Dim Trocados = Produtos.Where(Function(P) Lista.Contains(P.Codigo)).ToList().
+            GroupBy(Function(P) P.Codigo).ToDictionary(Function(G) G.Key, Function(G) Codigo_Fornecedor(G.First(), Tipo))
+        Return Function(Codigo) If(Codigo IsNot Nothing AndAlso Trocados.ContainsKey(Codigo) AndAlso Not String.IsNullOrWhiteSpace(Trocados(Codigo)), Trocados(Codigo), Codigo)
     End Function
 
     ''' <summary>
@@ -251,7 +270,7 @@ Public Class Classe_Inventario_Relatorio
         If Por_Classe_Rel Then
             Layout.Coluna("Classe", "Classe").Coluna("Estoque", "Estoque", "N3", True).Coluna("Valor_Total", "Valor total", "N2", True)
         Else
-            Layout.Campo_Grupo = "Classe"
+            If Imprimir_Agrupado Then Layout.Campo_Grupo = "Classe"
             Layout.Titulo_Grupo = "Classe: "
             Layout.Coluna("Codigo", "Código").Coluna("Nome", "Produto").Coluna("Estoque", "Estoque", "N3", True).
                 Coluna("Valor_Unitario", "Valor unitário", "N2").Coluna("Valor_Total", "Valor total", "N2", True)
