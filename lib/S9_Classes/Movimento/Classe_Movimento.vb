@@ -733,8 +733,9 @@ Public MustInherit Class Classe_Movimento
                 MyBase.Gravar_Linha()
             End If
             Controlador_Itens.Preparar_Gravacao(Contexto_Linha, Linha.Ordem)
+            ' The search row is written with the movement and its items.
+            Preencher_Pesquisa()
             MyBase.Gravar_Linha()
-            Gravar_Pesquisa()
             If _Controlador_Documentos_Fiscais IsNot Nothing Then _Controlador_Documentos_Fiscais.Gravar_Nota_Consumidor(Linha.Ordem)
             If _Controlador_DAV IsNot Nothing Then _Controlador_DAV.Gravar(Linha.Ordem)
             Movimento_Alterado = False
@@ -749,14 +750,18 @@ Public MustInherit Class Classe_Movimento
     ''' <summary>
     ''' Keeps the movement's search row (View_Movimento_Pesquisa, under the movement's key) as the movement was written:
     ''' its number, person, operation and kind, branch, seller, note model and effected flags, which the movement
-    ''' searches, the reports and the reading of the movement (its operation, Acha1) go by.
+    ''' searches, the reports and the reading of the movement (its operation, Acha1) go by. It is filled in the
+    ''' movement's context and written by the movement's own save (Gravar_Linha). The person's code and name come
+    ''' from the person read for the movement (Controlador_Cli_For) when it is the same one, else from the database.
     ''' </summary>
-    Private Sub Gravar_Pesquisa()
+    Private Sub Preencher_Pesquisa()
         Dim Ordem = Linha.Ordem, Cli_For = Linha.Ordem_Cli_For
         Dim Pesquisas = Contexto_Linha.Set(Of View_Movimento_Pesquisa)()
         Dim Pesquisa = Pesquisas.FirstOrDefault(Function(V) V.Ordem = Ordem)
         If Pesquisa Is Nothing Then Pesquisa = Pesquisas.Add(New View_Movimento_Pesquisa With {.Ordem = Ordem})
-        Dim Pessoa = Contexto_Linha.Set(Of Cli_For)().Where(Function(C) C.Ordem = Cli_For).Select(Function(C) New With {C.Codigo, C.Nome}).FirstOrDefault()
+        Dim Lida = If(_Controlador_Cli_For Is Nothing, Nothing, _Controlador_Cli_For.Linha)
+        Dim Pessoa = If(Lida IsNot Nothing AndAlso Lida.Ordem = Cli_For, New With {Lida.Codigo, Lida.Nome},
+                        Contexto_Linha.Set(Of Cli_For)().Where(Function(C) C.Ordem = Cli_For).Select(Function(C) New With {C.Codigo, C.Nome}).FirstOrDefault())
         Dim Operacao = If(_Controlador_Operacoes Is Nothing, Nothing, _Controlador_Operacoes.Linha)
         With Pesquisa
             .Ordem_Movimento = Ordem : .Sequencia = Linha.Sequencia : .Numero = CStr(Linha.Sequencia) : .Data = Linha.Data
@@ -768,10 +773,9 @@ Public MustInherit Class Classe_Movimento
             .Estoque_Efetivado = Linha.Efetivado_Estoque.GetValueOrDefault() : .Financeiro_Efetivado = Linha.Efetivado_Financeiro
             .Desefetivado = Linha.Desefetivado_Estoque OrElse Linha.Desefetivado_Financeiro
         End With
-        Contexto_Linha.SaveChanges()
     End Sub
 
-    ''' <summary>The operation of the movement read (kept on its search row, Gravar_Pesquisa) is read back, its kind as the movement keeps it.</summary>
+    ''' <summary>The operation of the movement read (kept on its search row, Preencher_Pesquisa) is read back, its kind as the movement keeps it.</summary>
     Private Sub Ler_Operacao_Pesquisa()
         Dim Ordem = Linha.Ordem
         Dim Ordem_Operacao = Contexto_Linha.Set(Of View_Movimento_Pesquisa)().Where(Function(V) V.Ordem = Ordem).Select(Function(V) V.Ordem_Operacao).FirstOrDefault()
