@@ -522,6 +522,12 @@ Public MustInherit Class Classe_Movimento
 
     ''' <summary>Writes the movement with its items; the error of the writing is thrown to the caller.</summary>
     Public Sub Gravar()
+        Dim Erro = Gravar_Erro()
+        If Erro IsNot Nothing Then Throw Erro
+    End Sub
+
+    ''' <summary>Writes the movement with its items (Gravar_Linha) and returns the error the writing told (Gravacao_Concluida), Nothing when written.</summary>
+    Private Function Gravar_Erro() As Exception
         Dim Erro As Exception = Nothing
         Dim Concluiu As Gravacao_ConcluidaEventHandler = Sub(ex) Erro = ex
         AddHandler Gravacao_Concluida, Concluiu
@@ -530,8 +536,8 @@ Public MustInherit Class Classe_Movimento
         Finally
             RemoveHandler Gravacao_Concluida, Concluiu
         End Try
-        If Erro IsNot Nothing Then Throw Erro
-    End Sub
+        Return Erro
+    End Function
 
     ''' <summary>Whether the movement is an entry or an exit (Linha.Entrada_Saida).</summary>
     Public ReadOnly Property Tipo_Operacao As Tipos_Operacao
@@ -1209,17 +1215,18 @@ Public MustInherit Class Classe_Movimento
     Public Function Efetiva_Estoque(Desefetiva As Boolean, Necessita_Efetivacao As Boolean) As Task(Of Boolean)
         If Linha Is Nothing Then Return Task.FromResult(False)
         If Necessita_Efetivacao AndAlso Controlador_Operacoes.Linha IsNot Nothing AndAlso Controlador_Operacoes.Linha.Movimenta_Estoque = 0 Then Return Task.FromResult(True)
-        Marcar_Estoque_Efetivado(Linha, Controlador_Itens.Lista_Produtos_Sem_Excluidos, Not Desefetiva)
-        Dim Erro As Exception = Nothing
-        Dim Concluiu As Gravacao_ConcluidaEventHandler = Sub(ex) Erro = ex
-        AddHandler Gravacao_Concluida, Concluiu
-        Try
-            Gravar_Linha()
-        Finally
-            RemoveHandler Gravacao_Concluida, Concluiu
-        End Try
-        If Erro IsNot Nothing Then Marcar_Estoque_Efetivado(Linha, Controlador_Itens.Lista_Produtos_Sem_Excluidos, Desefetiva)
-        Return Task.FromResult(Erro Is Nothing)
+        Return Task.FromResult(Gravar_Estoque_Efetivado(Not Desefetiva) Is Nothing)
+    End Function
+
+    ''' <summary>
+    ''' Writes the movement with its products counting in the stock (Efetivar) or no longer (Marcar_Estoque_Efetivado).
+    ''' Returns the error the writing told (Nothing when written); then the products stay as they were.
+    ''' </summary>
+    Protected Function Gravar_Estoque_Efetivado(Efetivar As Boolean) As Exception
+        Marcar_Estoque_Efetivado(Linha, Controlador_Itens.Lista_Produtos_Sem_Excluidos, Efetivar)
+        Dim Erro = Gravar_Erro()
+        If Erro IsNot Nothing Then Marcar_Estoque_Efetivado(Linha, Controlador_Itens.Lista_Produtos_Sem_Excluidos, Not Efetivar)
+        Return Erro
     End Function
 
     ''' <summary>Makes the items count in the stock (each with its quantity) or stop counting, and marks the movement so.</summary>

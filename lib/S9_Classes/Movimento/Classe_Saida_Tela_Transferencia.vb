@@ -210,7 +210,8 @@ Public Class Classe_Saida_Tela_Transferencia
     ''' transfer effected today. True when written; when the writing fails the items stay as they were.
     ''' </summary>
     Public Function Efetivar_Movimento() As Boolean
-        Gravar_Estoque_Efetivado(True)
+        Dim Erro = Gravar_Estoque_Efetivado(True)
+        If Erro IsNot Nothing Then Throw Erro
         With _Controlador_Saida_Transferencia
             .Linha.Ordem_Movimento = CInt(Linha.Ordem)
             .Linha.Situacao = Classe_Movimento_Transferencias.Codigo(Situacao_Transferencia.Efetivada)
@@ -220,17 +221,6 @@ Public Class Classe_Saida_Tela_Transferencia
         End With
         Return True
     End Function
-
-    ''' <summary>Writes the movement with its products counting in the stock (Efetivar) or no longer; when the writing fails they stay as they were.</summary>
-    Private Sub Gravar_Estoque_Efetivado(Efetivar As Boolean)
-        Marcar_Estoque_Efetivado(Linha, Controlador_Itens.Lista_Produtos_Sem_Excluidos, Efetivar)
-        Try
-            Gravar()
-        Catch
-            Marcar_Estoque_Efetivado(Linha, Controlador_Itens.Lista_Produtos_Sem_Excluidos, Not Efetivar)
-            Throw
-        End Try
-    End Sub
 
     ''' <summary>An effected transfer already received by the other branch cannot be undone.</summary>
     Public Sub Validar_Desefetivar_Transferencia()
@@ -244,7 +234,8 @@ Public Class Classe_Saida_Tela_Transferencia
     ''' </summary>
     Public Function Desefetivar_Movimento(Ordem_Motivo As Integer, Pedir_Confirmacao As Boolean) As Boolean
         If Pedir_Confirmacao AndAlso Not Confirmar_Desefetivar() Then Return False
-        Gravar_Estoque_Efetivado(False)
+        Dim Erro = Gravar_Estoque_Efetivado(False)
+        If Erro IsNot Nothing Then Throw Erro
         With _Controlador_Saida_Transferencia
             .Linha.Situacao = Classe_Movimento_Transferencias.Codigo(Situacao_Transferencia.Pendente)
             .Linha.Data_Transferencia = Nothing
