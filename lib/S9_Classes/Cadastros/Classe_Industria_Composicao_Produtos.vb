@@ -55,10 +55,12 @@ Public Class Classe_Industria_Composicao_Produtos
         End Get
         Set(value As Integer)
             If Not SetProperty(_Ordem_Tabela_Preco, value) Then Exit Property
+            Dim Digitado = Ordem(Detalhe_Componente)
+            Dim Precos = Precos_Tabela(Componentes.Select(Function(C) C.Ordem_Prod_Serv_Componente).Concat({Digitado}))
             For Each Componente In Componentes
-                Componente.Preco_Unitario = Preco_Tabela(Componente.Ordem_Prod_Serv_Componente)
+                Componente.Preco_Unitario = Preco(Precos, Componente.Ordem_Prod_Serv_Componente)
             Next
-            Preco_Unitario = Preco_Tabela(Ordem(Detalhe_Componente))
+            Preco_Unitario = Preco(Precos, Digitado)
         End Set
     End Property
 
@@ -103,14 +105,30 @@ Public Class Classe_Industria_Composicao_Produtos
         End Set
     End Property
 
-    ''' <summary>The price of the product in the price table chosen (0 when it has none there).</summary>
-    Private Function Preco_Tabela(Ordem_Prod_Serv As Integer) As Decimal
-        If Ordem_Prod_Serv = 0 OrElse _Ordem_Tabela_Preco = 0 Then Return 0D
+    ''' <summary>The prices of the products in the price table chosen, read in one query, by product (those without a price there are missing).</summary>
+    Private Function Precos_Tabela(Ordens_Prod_Serv As IEnumerable(Of Integer)) As Dictionary(Of Integer, Decimal)
+        Dim Precos As New Dictionary(Of Integer, Decimal)
+        Dim Ordens = Ordens_Prod_Serv.Where(Function(O) O <> 0).Distinct().ToList()
+        If Ordens.Count = 0 OrElse _Ordem_Tabela_Preco = 0 Then Return Precos
         Dim Tabela = _Ordem_Tabela_Preco
         Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
-            Return Contexto.Set(Of Prod_Serv_Precos)().Where(Function(P) P.Ordem_Prod_Serv = Ordem_Prod_Serv AndAlso P.Ordem_Tabela_Preco = Tabela).
-                Select(Function(P) CType(P.Preco, Decimal?)).FirstOrDefault().GetValueOrDefault()
+            For Each Lido In Contexto.Set(Of Prod_Serv_Precos)().Where(Function(P) Ordens.Contains(P.Ordem_Prod_Serv) AndAlso P.Ordem_Tabela_Preco = Tabela).
+                                 Select(Function(P) New With {P.Ordem_Prod_Serv, P.Preco}).ToList()
+                If Not Precos.ContainsKey(Lido.Ordem_Prod_Serv) Then Precos.Add(Lido.Ordem_Prod_Serv, Lido.Preco)
+            Next
         End Using
+        Return Precos
+    End Function
+
+    ''' <summary>The price of the product among those read (Precos_Tabela); 0 when it has none in the table.</summary>
+    Private Shared Function Preco(Precos As Dictionary(Of Integer, Decimal), Ordem_Prod_Serv As Integer) As Decimal
+        Dim Valor As Decimal
+        Return If(Precos.TryGetValue(Ordem_Prod_Serv, Valor), Valor, 0D)
+    End Function
+
+    ''' <summary>The price of the product in the price table chosen (0 when it has none there).</summary>
+    Private Function Preco_Tabela(Ordem_Prod_Serv As Integer) As Decimal
+        Return Preco(Precos_Tabela({Ordem_Prod_Serv}), Ordem_Prod_Serv)
     End Function
 
     ''' <summary>Reads the components of the product chosen, with their price, and its stock in the current branch.</summary>
@@ -121,17 +139,19 @@ Public Class Classe_Industria_Composicao_Produtos
             Estoque_Filial_Atual = 0
             Exit Sub
         End If
+        Dim Lidos As List(Of Componente_Composicao)
         Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
-            Dim Lidos = (From C In Contexto.Set(Of Prod_Serv_Composicao)().AsNoTracking()
-                         Join P In Contexto.Set(Of Prod_Serv)().AsNoTracking() On P.Ordem Equals C.Ordem_Prod_Serv_Componente
-                         Where C.Ordem_Prod_Serv = Produto
-                         Order By C.Ordem
-                         Select New Componente_Composicao With {.Ordem_Prod_Serv_Componente = P.Ordem, .Codigo = P.Codigo, .Nome = P.Nome, .Quantidade = C.Quantidade}).ToList()
-            For Each Lido In Lidos
-                Lido.Preco_Unitario = Preco_Tabela(Lido.Ordem_Prod_Serv_Componente)
-                Componentes.Add(Lido)
-            Next
+            Lidos = (From C In Contexto.Set(Of Prod_Serv_Composicao)().AsNoTracking()
+                     Join P In Contexto.Set(Of Prod_Serv)().AsNoTracking() On P.Ordem Equals C.Ordem_Prod_Serv_Componente
+                     Where C.Ordem_Prod_Serv = Produto
+                     Order By C.Ordem
+                     Select New Componente_Composicao With {.Ordem_Prod_Serv_Componente = P.Ordem, .Codigo = P.Codigo, .Nome = P.Nome, .Quantidade = C.Quantidade}).ToList()
         End Using
+        Dim Precos = Precos_Tabela(Lidos.Select(Function(L) L.Ordem_Prod_Serv_Componente))
+        For Each Lido In Lidos
+            Lido.Preco_Unitario = Preco(Precos, Lido.Ordem_Prod_Serv_Componente)
+            Componentes.Add(Lido)
+        Next
         Estoque_Filial_Atual = Classe_ProdServ_Estoque.Quantidade_Em_Estoque(Produto, If(Ambiente.Filial_Atual.Instancia Is Nothing, 0, CInt(Ambiente.Filial_Atual.Instancia.Ordem)))
     End Sub
 
