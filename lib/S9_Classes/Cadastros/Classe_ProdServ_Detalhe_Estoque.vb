@@ -36,10 +36,7 @@ Public Class Classe_ProdServ_Detalhe_Estoque
         Dim Linhas As List(Of Retorno_Busca)
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
             Dim Lista_Filiais = Contexto.Set(Of Filiais)().AsNoTracking().ToList()
-            Dim Itens = Itens_Do_Produto(Contexto, Ordem_Prod_Serv, 0).Where(Function(I) I.Item.Estoque_Efetivado <> 0).ToList()
-            Linhas = Saldos(Itens.Select(Function(I) New Movimentacao With {.Ordem_Filial = I.Movimento.Ordem_Filial, .Entrada_Saida = I.Movimento.Entrada_Saida,
-                                                                             .Ordem_Cor = I.Item.Ordem_Cor, .Ordem_Tamanho = I.Item.Ordem_Tamanho, .Ordem_Edicao = I.Item.Ordem_Edicao,
-                                                                             .Quantidade = I.Item.Quantidade}), Lista_Filiais.Select(Function(F) F.Ordem), Ordem_Prod_Serv, Casas_Decimais)
+            Linhas = Saldos(Movimentacoes_Efetivadas(Contexto, Ordem_Prod_Serv, 0), Lista_Filiais.Select(Function(F) F.Ordem), Ordem_Prod_Serv, Casas_Decimais)
             For Each Item In Linhas
                 Dim Ordem_Filial = Item.Ordem_Filial, Ordem_Cor = Item.Ordem_Cor, Ordem_Tamanho = Item.Ordem_Tamanho
                 Dim Filial = Lista_Filiais.FirstOrDefault(Function(F) F.Ordem = Ordem_Filial)
@@ -53,6 +50,14 @@ Public Class Classe_ProdServ_Detalhe_Estoque
         End Using
         Executa_Pesquisa(Linhas.AsQueryable(), 1)
     End Sub
+
+    ''' <summary>The product's items counted in the stock (effected, not deleted) as movements of the stock, of the branch (0: any).</summary>
+    Friend Shared Function Movimentacoes_Efetivadas(Contexto As S9DbContext, Ordem_Prod_Serv As Integer, Ordem_Filial As Integer) As List(Of Movimentacao)
+        Dim Itens = Itens_Do_Produto(Contexto, Ordem_Prod_Serv, Ordem_Filial).Where(Function(I) I.Item.Estoque_Efetivado <> 0).ToList()
+        Return Itens.Select(Function(I) New Movimentacao With {.Ordem_Filial = I.Movimento.Ordem_Filial, .Entrada_Saida = I.Movimento.Entrada_Saida,
+                                                               .Ordem_Cor = I.Item.Ordem_Cor, .Ordem_Tamanho = I.Item.Ordem_Tamanho, .Ordem_Edicao = I.Item.Ordem_Edicao,
+                                                               .Quantidade = I.Item.Quantidade}).ToList()
+    End Function
 
     ''' <summary>
     ''' The stock of each branch (every branch of Filiais, none left out) and of each colour, size and edition moved in

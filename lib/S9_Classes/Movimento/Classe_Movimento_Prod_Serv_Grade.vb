@@ -25,14 +25,15 @@ Public Class Classe_Movimento_Prod_Serv_Grade
 
     Private Function Ler_Grade() As List(Of Prod_Serv_Grade)
         Dim Produto As Integer? = Ordem_Prod_Serv
-        Dim Filial = If(Ambiente.Filial_Atual.Instancia Is Nothing, 0, Ambiente.Filial_Atual.Instancia.Ordem)
-        Dim Estoque As New Classe_ProdServ_Detalhe_Estoque
-        Estoque.Pesquisar(Ordem_Prod_Serv, 3)
+        Dim Filial = Ordem_Filial_Atual()
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            ' The current branch's stock, as the stock detail counts it (Saldos, 3 places), without the other branches.
+            Dim Estoques = Classe_ProdServ_Detalhe_Estoque.Saldos(Classe_ProdServ_Detalhe_Estoque.Movimentacoes_Efetivadas(Contexto, Ordem_Prod_Serv, Filial).Where(Function(M) M.Ordem_Filial = Filial),
+                                                                  Enumerable.Empty(Of Integer)(), Ordem_Prod_Serv, 3)
             Dim Itens = Contexto.Set(Of Prod_Serv_Grade)().AsNoTracking().Where(Function(G) G.Ordem_Prod_Serv = Produto).ToList()
             Dim Nomes_Tamanhos = Contexto.Set(Of Tamanhos)().AsNoTracking().ToDictionary(Function(T) T.Ordem, Function(T) T.Nome)
             Dim Nomes_Cores = Contexto.Set(Of Cores)().AsNoTracking().ToDictionary(Function(C) C.Ordem, Function(C) C.Nome)
-            Return Montar_Grade(Itens, Nomes_Tamanhos, Nomes_Cores, Estoque.Lista.Cast(Of Classe_ProdServ_Detalhe_Estoque.Retorno_Busca)().Where(Function(L) L.Ordem_Filial = Filial))
+            Return Montar_Grade(Itens, Nomes_Tamanhos, Nomes_Cores, Estoques)
         End Using
     End Function
 
