@@ -1162,12 +1162,14 @@ Public MustInherit Class Classe_Movimento
 
     ''' <summary>
     ''' A new item of this movement with the product, quantities, prices and discounts of another movement's item. It
-    ''' starts not effected in stock or finance (its movement effects it, Efetiva_Estoque), unless Manter_Estoque_Efetivado.
+    ''' starts not effected in finance, nor in stock (its movement effects it, Efetiva_Estoque) unless Manter_Estoque_Efetivado:
+    ''' then it keeps the stock effected of the item copied.
     ''' </summary>
     Public Function Copia_Item(Origem As Movimento_Item, Optional Manter_Estoque_Efetivado As Boolean = False) As Movimento_Item
         Dim Novo = Controlador_Itens.Instanciar_Linha()
         JaltaRio_Funcoes.Objetos.Transfere_Dados(Origem.Linha_Banco_Dados, Novo.Linha_Banco_Dados, {"Ordem", "Ordem_Movimento", "Numero_Linha", "Linha_Excluida"}, Nothing, True)
-        If Not Manter_Estoque_Efetivado Then Novo.Linha_Banco_Dados.Estoque_Efetivado = 0 : Novo.Linha_Banco_Dados.Efetivado_Financeiro = False
+        If Not Manter_Estoque_Efetivado Then Novo.Linha_Banco_Dados.Estoque_Efetivado = 0
+        Novo.Linha_Banco_Dados.Efetivado_Financeiro = False
         Novo.Controlador_Movimento_Item = Controlador_Itens
         Return Novo
     End Function

@@ -104,10 +104,11 @@ Public Class Classe_Movimento_Entrada_Tela_Entrada
 
     ''' <summary>
     ''' Copies this entry into a new one of the operation given (0: none yet), in the same branch: the items
-    ''' given (Nothing: all not deleted), each validated again, and with Copiar_Cli_For the supplier. With
-    ''' Gravar the new entry is written.
+    ''' given (Nothing: all not deleted), each validated again (with Manter_Estoque_Efetivado keeping its stock effected,
+    ''' Copia_Item), and with Copiar_Cli_For the supplier. With Gravar the new entry is written.
     ''' </summary>
-    Public Function Copia_Entrada(Ordem_Operacao As Integer, Itens As IEnumerable(Of Movimento_Item), Copiar_Cli_For As Boolean, Gravar As Boolean) As Retorno_Copia_Entrada
+    Public Function Copia_Entrada(Ordem_Operacao As Integer, Itens As IEnumerable(Of Movimento_Item), Copiar_Cli_For As Boolean, Gravar As Boolean,
+                                  Optional Manter_Estoque_Efetivado As Boolean = False) As Retorno_Copia_Entrada
         Dim Retorno As New Retorno_Copia_Entrada
         If Not Linha_Nova Then
             Dim Ordem = Linha.Ordem
@@ -123,7 +124,7 @@ Public Class Classe_Movimento_Entrada_Tela_Entrada
         Copia.Linha.Ordem_Filial = Linha.Ordem_Filial
         If Copiar_Cli_For AndAlso Linha.Ordem_Cli_For <> 0 Then Copia.Inicia_Cli_For(Linha.Ordem_Cli_For)
         If Ordem_Operacao <> 0 AndAlso Not Copia.Controlador_Operacoes.Acha1_Movimento_Ordem(Ordem_Operacao) Then Retorno.Falha = True
-        Retorno.Lista_Itens_Nao_Adicionados = Copia.Importar_Itens(If(Itens, Controlador_Itens.Lista_Sem_Excluidos), Nothing)
+        Retorno.Lista_Itens_Nao_Adicionados = Copia.Importar_Itens(If(Itens, Controlador_Itens.Lista_Sem_Excluidos), Nothing, Manter_Estoque_Efetivado)
         If Retorno.Lista_Itens_Nao_Adicionados.Count > 0 Then Retorno.Falha = True
         If Gravar Then Copia.Gravar_Linha()
         Retorno.Movimento = Copia

@@ -110,13 +110,12 @@ Public Class Classe_Movimento_Pedido_Compra_Recebimento_Parcial
     End Function
 
     Private Function Copiar(Ordem_Operacao As Integer, Quantidades As Dictionary(Of Movimento_Item, Decimal)) As Classe_Movimento_Entrada_Tela_Entrada.Retorno_Copia_Entrada
-        Dim Retorno = _Pedido.Copia_Entrada(Ordem_Operacao, Quantidades.Keys, True, False)
+        Dim Retorno = _Pedido.Copia_Entrada(Ordem_Operacao, Quantidades.Keys, True, False, Manter_Estoque_Efetivado:=True)
         If Retorno.Movimento Is Nothing Then Throw New Campo_Incorreto("Pedido", "O pedido de compra não existe mais.")
         Dim Novos = Retorno.Movimento.Controlador_Itens.Lista_Sem_Excluidos
         Dim Origens = Quantidades.Keys.Where(Function(I) Not Retorno.Lista_Itens_Nao_Adicionados.ContainsKey(I)).ToList()
         For i = 0 To Math.Min(Novos.Count, Origens.Count) - 1
             Novos(i).Quantidade = Quantidades(Origens(i))
-            Novos(i).Linha_Banco_Dados.Estoque_Efetivado = Origens(i).Linha_Banco_Dados.Estoque_Efetivado
         Next
         Retorno.Movimento.Calcula_Campos_Totalizadores(Nothing)
         Retorno.Movimento.Gravar()
