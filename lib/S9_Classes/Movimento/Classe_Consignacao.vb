@@ -223,10 +223,11 @@ Public Class Classe_Consignacao
 
     ''' <summary>
     ''' The customer's movements (not deleted) that are consignments, returns or sales of consigned goods of the side, by
-    ''' the direction and kind the movement keeps (Entrada_Saida, Tipo_Operacao), as the consignment report tells them.
+    ''' the direction and kind the movement keeps (Entrada_Saida, Tipo_Operacao), as the consignment report tells them
+    ''' (those kinds are filtered in the query, Classe_Consignacoes_Relatorios.Movimentos_Consignacao).
     ''' </summary>
     Private Shared Function Movimentos_Consignacao(Contexto As S9DbContext, Cliente As Integer, Lado As Enumerador.Tipos_Operacao) As Dictionary(Of Integer, Tipo_Movimento)
-        Return Contexto.Set(Of Movimento)().AsNoTracking().Where(Function(M) M.Ordem_Cli_For = Cliente AndAlso Not M.Apagado).
+        Return Classe_Consignacoes_Relatorios.Movimentos_Consignacao(Contexto.Set(Of Movimento)().AsNoTracking(), Lado).Where(Function(M) M.Ordem_Cli_For = Cliente AndAlso Not M.Apagado).
             Select(Function(M) New With {M.Ordem, M.Entrada_Saida, M.Tipo_Operacao}).ToList().
             Select(Function(M) New With {M.Ordem, .Tipo = Classe_Consignacoes_Relatorios.Tipo_Movimento(Lado, M.Entrada_Saida, M.Tipo_Operacao)}).
             Where(Function(M) M.Tipo <> Tipo_Movimento.Nenhum).ToDictionary(Function(M) M.Ordem, Function(M) M.Tipo)

@@ -130,7 +130,7 @@ Namespace Outros.Correcao_Erros.Correcao_Consignacoes
         Private Shared Function Ler_Consignacoes(Lado As Enumerador.Tipos_Operacao, Cli_For As Integer, Somente_Aberto As Boolean) As List(Of Linha_Correcao)
             Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
                 Dim Lidos = (From I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking()
-                             Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
+                             Join M In Classe_Consignacoes_Relatorios.Movimentos_Consignacao(Contexto.Set(Of Movimento)(), Lado) On I.Ordem_Movimento Equals M.Ordem
                              Where Not I.Linha_Excluida AndAlso Not M.Apagado AndAlso M.Ordem_Cli_For = Cli_For AndAlso I.Ordem_Prod_Serv IsNot Nothing
                              Select M.Sequencia, M.Data, M.Entrada_Saida, Tipo_Da_Operacao = M.Tipo_Operacao, I.Ordem_Prod_Serv, I.Ordem_Cor, I.Ordem_Tamanho, I.Ordem_Edicao,
                                     I.Codigo, I.Nome, I.Quantidade, I.Preco_Unitario).ToList()

@@ -105,6 +105,24 @@ Public Class Classe_Consignacoes_Relatorios
         Return Tipos.Select(Function(T) CStr(Ex_Enumeradores.Ler_Codigo(Lado)) & "|" & CStr(Ex_Enumeradores.Ler_Codigo(T))).ToArray()
     End Function
 
+    ''' <summary>The keys ("E|kind" or "S|kind") of what matters to the consignments of the side: the consignments, their returns and their sales (purchases, for inputs).</summary>
+    Private Shared Function Chaves_Consignacao(Lado As Enumerador.Tipos_Operacao) As IEnumerable(Of String)
+        Return If(Lado = Enumerador.Tipos_Operacao.Entrada, Consignacoes_Entrada.Concat(Devolucoes_Entrada).Concat(Compras_Entrada), Consignacoes_Saida.Concat(Devolucoes_Saida).Concat(Vendas_Saida))
+    End Function
+
+    ''' <summary>
+    ''' The movements whose direction and kind (Entrada_Saida, Tipo_Operacao) are among those that matter to the consignments of
+    ''' the side (Chaves_Consignacao), filtered in the query; Tipo_Movimento tells what each one is.
+    ''' </summary>
+    Public Shared Function Movimentos_Consignacao(Movimentos As IQueryable(Of Movimento), Lado As Enumerador.Tipos_Operacao) As IQueryable(Of Movimento)
+        Dim Pares = Chaves_Consignacao(Lado).Select(Function(C) C.Split("|"c)).ToList()
+        Dim Entrada = CStr(Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada)), Saida = CStr(Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Saida))
+        Dim Tipos_Entrada = Pares.Where(Function(P) P(0) = Entrada).Select(Function(P) P(1)).ToList()
+        Dim Tipos_Saida = Pares.Where(Function(P) P(0) = Saida).Select(Function(P) P(1)).ToList()
+        Return Movimentos.Where(Function(M) (M.Entrada_Saida = Entrada AndAlso Tipos_Entrada.Contains(M.Tipo_Operacao)) OrElse
+                                            (M.Entrada_Saida = Saida AndAlso Tipos_Saida.Contains(M.Tipo_Operacao)))
+    End Function
+
     ''' <summary>What a movement of that direction ("E"/"S") and kind of operation is to the consignments of the side.</summary>
     Public Shared Function Tipo_Movimento(Lado As Enumerador.Tipos_Operacao, Entrada_Saida As String, Tipo_Operacao As String) As Tipos_Movimento_Consignacao
         Dim Chave = Entrada_Saida & "|" & Tipo_Operacao
@@ -203,8 +221,7 @@ Public Class Classe_Consignacoes_Relatorios
             Dim Classe = Chave_Filtro(Detalhe_Classes), Subclasse = Chave_Filtro(Detalhe_SubClasses), Grupo = Chave_Filtro(Detalhe_Grupos), Familia = Chave_Filtro(Detalhe_Familias)
             Dim P1 = Chave_Filtro(Detalhe_Pesquisa_1), P2 = Chave_Filtro(Detalhe_Pesquisa_2), P3 = Chave_Filtro(Detalhe_Pesquisa_3)
             Dim Tipo_Codigo = If(Tipo_Produto, "")
-            Dim Tipos = If(Lado = Enumerador.Tipos_Operacao.Entrada, Consignacoes_Entrada.Concat(Devolucoes_Entrada).Concat(Compras_Entrada), Consignacoes_Saida.Concat(Devolucoes_Saida).Concat(Vendas_Saida)).
-                Select(Function(C) C.Split("|"c)(1)).Distinct().ToList()
+            Dim Tipos = Chaves_Consignacao(Lado).Select(Function(C) C.Split("|"c)(1)).Distinct().ToList()
             Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
                 Dim Lidos = (From I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking()
                              Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
