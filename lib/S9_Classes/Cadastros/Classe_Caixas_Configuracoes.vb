@@ -69,14 +69,10 @@ Public Class Classe_Caixas_Configuracoes
         End Set
     End Property
 
-    Private Shared Function Ordem(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return If(Detalhe.Valor_Salvar Is Nothing OrElse Not IsNumeric(Detalhe.Valor_Salvar), 0, CInt(Detalhe.Valor_Salvar))
-    End Function
-
     ''' <summary>Writes the settings with the supervisor and the register chosen.</summary>
     Public Overloads Sub Gravar()
-        ORDEM_SUPERVISOR = Ordem(Detalhe_Supervisor)
-        ORDEM_CAIXA_SANGRIA = Ordem(Detalhe_Caixa)
+        ORDEM_SUPERVISOR = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Supervisor)
+        ORDEM_CAIXA_SANGRIA = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Caixa)
         Gravar_Lista_Sync()
     End Sub
 

@@ -1,4 +1,5 @@
 Imports System.Collections.ObjectModel
+Imports System.Linq.Expressions
 Imports JaltaRio_Classe_Dados
 Imports S9_Ambiente
 Imports S9_Classe_Dados
@@ -56,16 +57,12 @@ Public Class Classe_Carga_Tributaria
         Dim Taxa = Function(Elemento As XElement, Nome As String) Decimal.Parse(If(CStr(Elemento.Attribute(Nome)), "0"), Cultura)
         Try
             Return XDocument.Load(Caminho).Root.Elements().Select(Function(E) New Carga_Tributaria With {
-                .Codigo = Somente_Digitos(CStr(E.Attribute("Codigo"))), .Tipo = If(CStr(E.Attribute("Tipo")), Tipo_NCM).Trim().ToUpperInvariant(),
+                .Codigo = JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(CStr(E.Attribute("Codigo"))), .Tipo = If(CStr(E.Attribute("Tipo")), Tipo_NCM).Trim().ToUpperInvariant(),
                 .UF = If(CStr(E.Attribute("UF")), "").Trim().ToUpperInvariant(), .Aliquota_Nacional = Taxa(E, "Nacional"), .Aliquota_Importado = Taxa(E, "Importado"),
                 .Aliquota_Estadual = Taxa(E, "Estadual"), .Aliquota_Municipal = Taxa(E, "Municipal")}).Where(Function(C) C.Codigo <> "").ToList()
         Catch ex As Exception When TypeOf ex Is Xml.XmlException OrElse TypeOf ex Is FormatException
             Throw New Campo_Incorreto("Arquivo", "O arquivo não é uma tabela de cargas tributárias: " & ex.Message)
         End Try
-    End Function
-
-    Private Shared Function Somente_Digitos(Codigo As String) As String
-        Return New String(If(Codigo, "").Where(Function(C) Char.IsDigit(C)).ToArray())
     End Function
 
     ''' <summary>Keeps the rates of the file: a code (of the same table and state) already kept takes the new rates. Returns how many.</summary>
@@ -110,7 +107,7 @@ Public Class Classe_Carga_Tributaria
             Dim E_Servico = Produto.Tipo = Servico
             Dim Codigo As String = Nothing
             If Not If(E_Servico, Codigos_NBS, Codigos_NCM).TryGetValue(If(E_Servico, Produto.Ordem_NBS, Produto.Ordem_NCM), Codigo) Then Continue For
-            Dim Modelo As New Carga_Tributaria With {.Tipo = If(E_Servico, Tipo_NBS, Tipo_NCM), .Codigo = Somente_Digitos(Codigo), .UF = Estado}
+            Dim Modelo As New Carga_Tributaria With {.Tipo = If(E_Servico, Tipo_NBS, Tipo_NCM), .Codigo = JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(Codigo), .UF = Estado}
             Dim Carga As Carga_Tributaria = Nothing
             If Not Por_Chave.TryGetValue(Chave(Modelo), Carga) Then
                 Modelo.UF = ""
@@ -141,27 +138,28 @@ Public Class Classe_Carga_Tributaria
     ''' <summary>Lists the products (not services) without NCM, to be given one.</summary>
     Public Sub Pega_Produtos_sem_NCM()
         Dim Servico = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Servico))
-        Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
-            For Each Produto In Contexto.Set(Of Prod_Serv)().AsNoTracking().Where(Function(P) P.Tipo <> Servico AndAlso P.Ordem_NCM = 0).OrderBy(Function(P) P.Nome).ToList()
-                Lista_Corrigir_NCM.Add(New Prod_Serv_NCMDetalhe(Produto))
-            Next
-        End Using
+        Listar_Sem_Codigo(Lista_Corrigir_NCM, Function(P) P.Tipo <> Servico AndAlso P.Ordem_NCM = 0)
     End Sub
 
     ''' <summary>Lists the services without NBS, to be given one.</summary>
     Public Sub Pega_Produtos_sem_NBS()
         Dim Servico = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Servico))
+        Listar_Sem_Codigo(Lista_Corrigir_NBS, Function(P) P.Tipo = Servico AndAlso P.Ordem_NBS = 0)
+    End Sub
+
+    ''' <summary>Adds to the list the products and services of the condition (those without their code), by name.</summary>
+    Private Shared Sub Listar_Sem_Codigo(Lista As ObservableCollection(Of Prod_Serv_NCMDetalhe), Sem_Codigo As Expression(Of Func(Of Prod_Serv, Boolean)))
         Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
-            For Each Produto In Contexto.Set(Of Prod_Serv)().AsNoTracking().Where(Function(P) P.Tipo = Servico AndAlso P.Ordem_NBS = 0).OrderBy(Function(P) P.Nome).ToList()
-                Lista_Corrigir_NBS.Add(New Prod_Serv_NCMDetalhe(Produto))
+            For Each Produto In Contexto.Set(Of Prod_Serv)().AsNoTracking().Where(Sem_Codigo).OrderBy(Function(P) P.Nome).ToList()
+                Lista.Add(New Prod_Serv_NCMDetalhe(Produto))
             Next
         End Using
     End Sub
 
     ''' <summary>Writes the NCM and NBS codes chosen in the lists to their products, then updates the rates (Atualizar_NCM).</summary>
     Public Sub Aplicar_Alteracoes()
-        Dim NCMs = Lista_Corrigir_NCM.Where(Function(L) Prod_Serv_NCMDetalhe.Ordem_Escolhida(L.Associacao_NCM) <> 0).ToDictionary(Function(L) L.Ordem_Prod_Serv, Function(L) Prod_Serv_NCMDetalhe.Ordem_Escolhida(L.Associacao_NCM))
-        Dim NBSs = Lista_Corrigir_NBS.Where(Function(L) Prod_Serv_NCMDetalhe.Ordem_Escolhida(L.Associacao_NBS) <> 0).ToDictionary(Function(L) L.Ordem_Prod_Serv, Function(L) Prod_Serv_NCMDetalhe.Ordem_Escolhida(L.Associacao_NBS))
+        Dim NCMs = Lista_Corrigir_NCM.Where(Function(L) Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(L.Associacao_NCM) <> 0).ToDictionary(Function(L) L.Ordem_Prod_Serv, Function(L) Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(L.Associacao_NCM))
+        Dim NBSs = Lista_Corrigir_NBS.Where(Function(L) Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(L.Associacao_NBS) <> 0).ToDictionary(Function(L) L.Ordem_Prod_Serv, Function(L) Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(L.Associacao_NBS))
         Dim Ordens = NCMs.Keys.Concat(NBSs.Keys).ToList()
         Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             For Each Produto In Contexto.Set(Of Prod_Serv)().Where(Function(P) Ordens.Contains(P.Ordem)).ToList()

@@ -207,6 +207,8 @@ Public Class Classe_Cli_For_Informacoes
     ''' <summary>The totals the receivables' boxes show (Total_Geral, Recebidas, A_Receber, Vencidas, then one per situation code).</summary>
     Public ReadOnly Property Tabela_Receber_Valores_Tela As New Dictionary(Of String, Decimal)
     ''' <summary>The receivables' totals being worked out by the last rebuild, before the boxes show them.</summary>
+    Public ReadOnly Property Tabela_Temp_Receber_Valores_Tela_Em_Andamento As New Dictionary(Of String, Decimal)
+
     ''' <summary>
     ''' Reads into the account book (Controlador_Conta_Caderno) the row's receivables of its account book (Tela_Origem
     ''' Conta_Caderno, kept by its code or its name) of the branch chosen there (none: every branch): all of them
@@ -215,7 +217,7 @@ Public Class Classe_Cli_For_Informacoes
     Public Sub Pesquisar_Conta_Caderno(Tipo_Contas As Integer)
         Dim Controlador = Controlador_Conta_Caderno
         Dim Cli_For = Ordem_Cli_For
-        Dim Filial = If(Controlador.Detalhe_Filial.Valor_Salvar Is Nothing OrElse Not IsNumeric(Controlador.Detalhe_Filial.Valor_Salvar), 0, CInt(Controlador.Detalhe_Filial.Valor_Salvar))
+        Dim Filial = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Controlador.Detalhe_Filial)
         Dim Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber)
         Dim Origens = {Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_De_Origem.Conta_Caderno), Tela_De_Origem.Conta_Caderno.ToString()}
         Dim Recebida = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Efetivada)
@@ -226,8 +228,6 @@ Public Class Classe_Cli_For_Informacoes
         If Tipo_Contas = 2 Then Consulta = Consulta.Where(Function(C) C.Situacao = Aberta)
         Controlador.Executa_Pesquisa(Consulta.OrderBy(Function(C) C.Data_Vencimento).ThenBy(Function(C) C.Ordem), 1)
     End Sub
-
-    Public ReadOnly Property Tabela_Temp_Receber_Valores_Tela_Em_Andamento As New Dictionary(Of String, Decimal)
 
     Private _Lista_Contas_Pagar As List(Of Financeiro_Contas)
     Private _Lista_Contas_Receber As List(Of Financeiro_Contas)

@@ -27,12 +27,8 @@ Public Class Classe_Industria_Composicao_Produtos
 
     Public Sub New()
         AddHandler Detalhe_Produto.Valor_SalvarChanged, Sub() Pesquisar()
-        AddHandler Detalhe_Componente.Valor_SalvarChanged, Sub() Preco_Unitario = Preco_Tabela(Ordem(Detalhe_Componente))
+        AddHandler Detalhe_Componente.Valor_SalvarChanged, Sub() Preco_Unitario = Preco_Tabela(Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Componente))
     End Sub
-
-    Private Shared Function Ordem(Detalhe As Detalhes_Sub_Tabela) As Integer
-        Return If(Detalhe.Valor_Salvar Is Nothing OrElse Not IsNumeric(Detalhe.Valor_Salvar), 0, CInt(Detalhe.Valor_Salvar))
-    End Function
 
     Private _Tabelas_Preco As List(Of Tabelas_Preco)
     ''' <summary>The price tables the components are priced by.</summary>
@@ -55,7 +51,7 @@ Public Class Classe_Industria_Composicao_Produtos
         End Get
         Set(value As Integer)
             If Not SetProperty(_Ordem_Tabela_Preco, value) Then Exit Property
-            Dim Digitado = Ordem(Detalhe_Componente)
+            Dim Digitado = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Componente)
             Dim Precos = Precos_Tabela(Componentes.Select(Function(C) C.Ordem_Prod_Serv_Componente).Concat({Digitado}))
             For Each Componente In Componentes
                 Componente.Preco_Unitario = Preco(Precos, Componente.Ordem_Prod_Serv_Componente)
@@ -134,7 +130,7 @@ Public Class Classe_Industria_Composicao_Produtos
     ''' <summary>Reads the components of the product chosen, with their price, and its stock in the current branch.</summary>
     Public Sub Pesquisar()
         Componentes.Clear()
-        Dim Produto = Ordem(Detalhe_Produto)
+        Dim Produto = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Produto)
         If Produto = 0 Then
             Estoque_Filial_Atual = 0
             Exit Sub
@@ -152,7 +148,7 @@ Public Class Classe_Industria_Composicao_Produtos
             Lido.Preco_Unitario = Preco(Precos, Lido.Ordem_Prod_Serv_Componente)
             Componentes.Add(Lido)
         Next
-        Estoque_Filial_Atual = Classe_ProdServ_Estoque.Quantidade_Em_Estoque(Produto, If(Ambiente.Filial_Atual.Instancia Is Nothing, 0, CInt(Ambiente.Filial_Atual.Instancia.Ordem)))
+        Estoque_Filial_Atual = Classe_ProdServ_Estoque.Quantidade_Em_Estoque(Produto, Ordem_Filial_Atual())
     End Sub
 
     ''' <summary>
@@ -175,9 +171,9 @@ Public Class Classe_Industria_Composicao_Produtos
 
     ''' <summary>Adds the component typed, then clears the fields for the next.</summary>
     Public Sub Adicionar_Componente()
-        Dim Componente As New Componente_Composicao With {.Ordem_Prod_Serv_Componente = Ordem(Detalhe_Componente), .Codigo = CStr(Detalhe_Componente.Valor_Chave),
+        Dim Componente As New Componente_Composicao With {.Ordem_Prod_Serv_Componente = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Componente), .Codigo = CStr(Detalhe_Componente.Valor_Chave),
                                                           .Nome = CStr(Detalhe_Componente.Valor_Detalhe), .Quantidade = Quantidade, .Preco_Unitario = Preco_Unitario}
-        Adicionar(Componentes, Ordem(Detalhe_Produto), Componente)
+        Adicionar(Componentes, Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Produto), Componente)
         Detalhe_Componente.Inicializar()
         Quantidade = 0
         Preco_Unitario = 0
@@ -207,7 +203,7 @@ Public Class Classe_Industria_Composicao_Produtos
 
     ''' <summary>Writes the components listed as the product's composition; the product is composite while it has some.</summary>
     Public Sub Gravar()
-        Dim Produto = Ordem(Detalhe_Produto)
+        Dim Produto = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Produto)
         If Produto = 0 Then Throw New Campo_Obrigatorio_Branco("Produto", "Informe o produto da composição.")
         Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Gravadas = Contexto.Set(Of Prod_Serv_Composicao)().Where(Function(C) C.Ordem_Prod_Serv = Produto).ToList()

@@ -51,11 +51,6 @@ Public Class Prod_Serv_NCMDetalhe
         End Get
     End Property
 
-    ''' <summary>The key of the code chosen (0: none yet).</summary>
-    Public Shared Function Ordem_Escolhida(Associacao As Detalhes_Sub_Tabela) As Integer
-        Return If(Associacao.Valor_Salvar Is Nothing OrElse Not IsNumeric(Associacao.Valor_Salvar), 0, CInt(Associacao.Valor_Salvar))
-    End Function
-
     Private Shared Function Codigo_Nome(Associacao As Detalhes_Sub_Tabela) As String
         If Associacao.Valor_Chave Is Nothing Then Return ""
         Return CStr(Associacao.Valor_Chave) & " - " & CStr(Associacao.Valor_Detalhe)
