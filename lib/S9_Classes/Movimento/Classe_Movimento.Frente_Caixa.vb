@@ -197,18 +197,6 @@ Partial Public Class Classe_Movimento
         Return _Controlador_Formas_Recebimento_Pagamento IsNot Nothing AndAlso _Controlador_Formas_Recebimento_Pagamento.Ocorreu_Alteracao
     End Function
 
-    ''' <summary>Whether a flag of the movement row (kept as text or number) is on.</summary>
-    Public Shared Function Marcado(Valor As Object) As Boolean
-        If Valor Is Nothing OrElse TypeOf Valor Is DBNull Then Return False
-        Dim Texto = Convert.ToString(Valor).Trim()
-        If Texto = "" Then Return False
-        Dim Logico As Boolean
-        If Boolean.TryParse(Texto, Logico) Then Return Logico
-        Dim Numero As Decimal
-        If Decimal.TryParse(Texto, Numero) Then Return Numero <> 0
-        Return Texto.ToUpperInvariant() = "S"
-    End Function
-
     ''' <summary>
     ''' Effects what the save left pending and writes the movement: the stock when it is being effected
     ''' (Efetivando_Estoque; Efetiva_Estoque), the financial settlement when it is being effected or changed (its
@@ -216,7 +204,7 @@ Partial Public Class Classe_Movimento
     ''' </summary>
     Public Async Function Efetiva_GravaAsync() As Task
         If Linha Is Nothing Then Exit Function
-        If Marcado(Linha.Efetivando_Estoque) AndAlso Not Linha.Efetivado_Estoque.GetValueOrDefault() Then
+        If Linha.Efetivando_Estoque <> 0 AndAlso Not Linha.Efetivado_Estoque.GetValueOrDefault() Then
             If Not Await Efetiva_Estoque(Desefetiva:=False, Necessita_Efetivacao:=True) Then Throw New InvalidOperationException("Falha ao tentar efetivar o estoque.")
         End If
         If Linha.Efetivando_Financeiro OrElse Houve_Alteracao_Contrato_Financeiro_Vinculado() Then
