@@ -57,15 +57,7 @@ Public Class Classe_Envio_Email_Ordens_Servico
         Dim Extrato As New Classe_OS_Extrato_Relatorio(Controlador_Ordem_Servico.Controlador_Movimento_Ordem_Servico.Linha.Ordem,
                                                        Controlador_Ordem_Servico.Controlador_Configuracao_Geral)
         Extrato.Pesquisar_Ordem_Servico(False)
-        Dim Linhas As New List(Of String) From {Ambiente.Sistema.Nome_Empresa, "Extrato da Ordem de Serviço " & Extrato.Ordem_Servico.Numero}
-        If Extrato.Cliente IsNot Nothing Then Linhas.Add("Cliente: " & Extrato.Cliente.Codigo & " - " & Extrato.Cliente.Nome)
-        If Extrato.Movimento IsNot Nothing Then Linhas.Add("Data: " & Extrato.Movimento.Data?.ToString("dd/MM/yyyy"))
-        Linhas.Add("Item: " & Extrato.Ordem_Servico.Nome_Prod_Serv)
-        Linhas.AddRange(Extrato.Detalhes().Select(Function(D) D.Key & ": " & D.Value))
-        Linhas.Add("")
-        Linhas.AddRange(Extrato.Itens.Select(Function(I) I.Codigo & "  " & I.Nome & "  " & I.Quantidade.ToString("N2") & " x " & I.Preco_Unitario.ToString("N2") & " = " & I.Preco_Total_Com_Desconto.ToString("N2")))
-        Linhas.Add("Total: " & Extrato.Itens.Sum(Function(I) I.Preco_Total_Com_Desconto).ToString("N2"))
-        Return Modulo_Relatorios.Pdf_Texto(Linhas)
+        Return Modulo_Relatorios.Pdf_Texto(Extrato.Linhas_Texto())
     End Function
 
     Private _Escolhidos As (Configuracao As Integer, Layout As Integer)

@@ -65,6 +65,22 @@ Public Class Classe_OS_Extrato_Relatorio
         If Erro IsNot Nothing AndAlso Not Args.Handled Then Throw Erro
     End Sub
 
+    ''' <summary>
+    ''' The extract of the order read as lines of text (the e-mail's PDF): the company, its number, customer, date, item and
+    ''' details, then its products and services with their values and the total.
+    ''' </summary>
+    Public Function Linhas_Texto() As List(Of String)
+        Dim Linhas As New List(Of String) From {Ambiente.Sistema.Nome_Empresa, "Extrato da Ordem de Serviço " & Ordem_Servico.Numero}
+        If Cliente IsNot Nothing Then Linhas.Add("Cliente: " & Cliente.Codigo & " - " & Cliente.Nome)
+        If Movimento IsNot Nothing Then Linhas.Add("Data: " & Movimento.Data?.ToString("dd/MM/yyyy"))
+        Linhas.Add("Item: " & Ordem_Servico.Nome_Prod_Serv)
+        Linhas.AddRange(Detalhes().Select(Function(D) D.Key & ": " & D.Value))
+        Linhas.Add("")
+        Linhas.AddRange(Itens.Select(Function(I) I.Codigo & "  " & I.Nome & "  " & I.Quantidade.ToString("N2") & " x " & I.Preco_Unitario.ToString("N2") & " = " & I.Preco_Total_Com_Desconto.ToString("N2")))
+        Linhas.Add("Total: " & Itens.Sum(Function(I) I.Preco_Total_Com_Desconto).ToString("N2"))
+        Return Linhas
+    End Function
+
     ''' <summary>Opens (or prints) the extract of the order read.</summary>
     Public Sub Abrir_Relatorio()
         Dim Layout As New Modelo_Relatorio("Extrato da Ordem de Serviço " & If(Ordem_Servico Is Nothing, "", Ordem_Servico.Numero))
