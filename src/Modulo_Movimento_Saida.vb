@@ -412,6 +412,34 @@ Public Module Modulo_Movimento_Saida
         Return False
     End Function
 
+    ''' <summary>
+    ''' Prints (Imprimir, given the printer) on the computer's default printer (Impressora_Padrao) or on the one the user
+    ''' picks (a blank choice cancels quietly), in the fade-in callback of a wait indicator over the screen, where its
+    ''' errors are caught: the indicator is hidden once the report opened or failed; an empty list runs Lista_Vazia,
+    ''' any other error shows its message.
+    ''' </summary>
+    Public Sub Imprimir_Com_Espera(Tela As Object, Impressora_Padrao As String, Imprimir As Action(Of String), Lista_Vazia As Action(Of Exception))
+        Dim Impressora As String = Impressora_Padrao
+        If String.IsNullOrWhiteSpace(Impressora) Then
+            Impressora = Relatorio.Mostrar_Tela_Selecionar_Impressora().Nome
+            If String.IsNullOrWhiteSpace(Impressora) Then Exit Sub
+        End If
+        Dim UC_Espera As New S9_Funcoes.Espera_Circular
+        S9_Funcoes.Modulo_Animacoes.Exibir_Tela(UC_Espera, Tela.Tela_Raiz, Tela.Tela_Em_Si, False, 300, 0, True,
+                                                Sub()
+                                                    Try
+                                                        Imprimir(Impressora)
+                                                        S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
+                                                    Catch ex As S9_Excecao.Excecoes.Validacao.Lista_Esta_Vazia
+                                                        S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
+                                                        Lista_Vazia(ex)
+                                                    Catch ex As Exception
+                                                        S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
+                                                        Avisar(Tela, ex.Message)
+                                                    End Try
+                                                End Sub)
+    End Sub
+
 #Region "Fiscal documents' menu entries"
 
     ''' <summary>Shows the message on the screen, the focus going back to its current tab.</summary>

@@ -628,35 +628,14 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     End Sub
 
     Private Sub Impressao_Carne_Customizada(Ordem_Layout As Int32, Optional Carne_Matricial As Boolean = False)
-        ' One copy per account of the booklet kinds the sale's settlement made.
+        ' One copy per account of the booklet kinds the sale's settlement made, on the computer's default booklet printer.
         Dim Tipos_Conta As List(Of String) = Classe_Financeiro_Contas_Filtros_v2.Codigos_Carne()
-        ' The computer's default booklet printer; if blank the user is asked, and a blank choice
-        ' cancels without any message.
-        Dim Modelo_Impresso As String = S9_Ambiente.Ambiente.Computador_Atual.Impressora_Padrao_Carnes
-        Dim UC_Espera = New Espera_Circular
-
-        If String.IsNullOrWhiteSpace(Modelo_Impresso) Then
-            Modelo_Impresso = Relatorio.Mostrar_Tela_Selecionar_Impressora().Nome
-            If String.IsNullOrWhiteSpace(Modelo_Impresso) Then Exit Sub
-        End If
-        ' The printing runs in the fade-in callback, so its errors are caught there.
-        Modulo_Animacoes.Exibir_Tela(UC_Espera, Me.Tela_Raiz, Me.Tela_Em_Si, False, 300, 0, True,
-                                     New Animacoes.Opacidade_CallBack(Sub()
-                                                                          Try
-                                                                              Modulo_Relatorios.Imprimir_Relatorio_Paginado_v2(Tipos_Relatorio.Tipo_Movimento_Financeiro,
-                                                                                                                                Modelo_Impresso, "", Ordem_Layout,
-                                                                                                                                False, True, Carne_Matricial, Ordem_Movimento:=Controlador_Movimento.Linha.Ordem,
-                                                                                                                                Tipos_Conta:=Tipos_Conta)
-                                                                              Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
-                                                                          Catch ex As S9_Excecao.Excecoes.Validacao.Lista_Esta_Vazia
-                                                                              ' The wait indicator was already shown, so it is hidden before the message appears.
-                                                                              Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
-                                                                              ShowNoCarneSelectedDialog()
-                                                                          Catch ex As Exception
-                                                                              Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
-                                                                              Exibir_Dialogo("Atenção", ex.Message, Retorna_Objeto_Foco_Aba_Atual(), False, Nothing)
-                                                                          End Try
-                                                                      End Sub))
+        Modulo_Movimento_Saida.Imprimir_Com_Espera(Me, S9_Ambiente.Ambiente.Computador_Atual.Impressora_Padrao_Carnes,
+                                                   Sub(Impressora) Modulo_Relatorios.Imprimir_Relatorio_Paginado_v2(Tipos_Relatorio.Tipo_Movimento_Financeiro,
+                                                                                                                          Impressora, "", Ordem_Layout,
+                                                                                                                          False, True, Carne_Matricial, Ordem_Movimento:=Controlador_Movimento.Linha.Ordem,
+                                                                                                                          Tipos_Conta:=Tipos_Conta),
+                                                   Sub(ex) ShowNoCarneSelectedDialog())
     End Sub
 
     ''' <summary>
@@ -1226,32 +1205,14 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     End Sub
 
     ''' <summary>
-    ''' Prints on the computer's default ticket printer, or on the one the user picks (a blank choice
-    ''' cancels quietly), behind a wait indicator.
+    ''' Prints the sale's movement on the computer's default ticket printer, or on the one the user picks, behind a
+    ''' wait indicator (the sale screens' shared printing).
     ''' </summary>
     Private Sub Impressao_Ticket_Customizada(Ordem_Layout As Int32, Optional Ticket_Matricial As Boolean = False)
-        Dim UC_Espera As New Espera_Circular
-        Dim pasta_destino As String = Ambiente.Computador_Atual.Impressora_Padrao_Ticket
-        If String.IsNullOrWhiteSpace(pasta_destino) Then
-            pasta_destino = Relatorio.Mostrar_Tela_Selecionar_Impressora.Nome
-            If String.IsNullOrWhiteSpace(pasta_destino) Then Exit Sub
-        End If
-        ' The sale's movement is printed in the fade-in callback, where its errors are caught; the
-        ' wait indicator is hidden once the report opened or failed.
-        Modulo_Animacoes.Exibir_Tela(UC_Espera, Tela_Raiz, Tela_Em_Si, False, 300, 0, True,
-                                     New Animacoes.Opacidade_CallBack(Sub()
-                                                                          Try
-                                                                              Modulo_Relatorios.Imprimir_Relatorio_Paginado_v2(Tipos_Relatorio.Movimento, -1, "", Ordem_Layout,
-                                                                                                                                False, True, pasta_destino, True, Ordem_Movimento:=Controlador_Movimento.Linha.Ordem)
-                                                                              Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
-                                                                          Catch ex As S9_Excecao.Excecoes.Validacao.Lista_Esta_Vazia
-                                                                              Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
-                                                                              Exibir_Dialogo("Atenção", ex.Message)
-                                                                          Catch ex As Exception
-                                                                              Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
-                                                                              Exibir_Dialogo("Atenção", ex.Message, Retorna_Objeto_Foco_Aba_Atual())
-                                                                          End Try
-                                                                      End Sub))
+        Modulo_Movimento_Saida.Imprimir_Com_Espera(Me, Ambiente.Computador_Atual.Impressora_Padrao_Ticket,
+                                                   Sub(Impressora) Modulo_Relatorios.Imprimir_Relatorio_Paginado_v2(Tipos_Relatorio.Movimento, -1, "", Ordem_Layout,
+                                                                                                                        False, True, Impressora, True, Ordem_Movimento:=Controlador_Movimento.Linha.Ordem),
+                                                   Sub(ex) Exibir_Dialogo("Atenção", ex.Message))
     End Sub
 
 #End Region
