@@ -532,9 +532,8 @@ Public Module Modulo_Movimento_Saida
     ''' </summary>
     Public Function CFe_Emitido(Tela As Object, Controlador_Movimento As Classe_Movimento) As Movimento_Documentos_Fiscais
         If Not Movimento_Gravado(Tela, Controlador_Movimento) Then Return Nothing
-        Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
-        Dim CFe = Controlador_Movimento.Controlador_Documentos_Fiscais.Resumo_Documento("59")
-        If CFe Is Nothing OrElse String.IsNullOrEmpty(CFe.Chave_Acesso) Then
+        Dim CFe = CFe_Com_Chave(Controlador_Movimento)
+        If CFe Is Nothing Then
             Avisar(Tela, "SAT não emitido.")
             Return Nothing
         End If
@@ -577,18 +576,20 @@ Public Module Modulo_Movimento_Saida
         Tela.Grava_Log_V2(Util.Log.Enum.Acao_INTERMEDIARIO.IMPRESSAO_VISUALIZACAO, "Consultou SAT")
     End Sub
 
-    ''' <summary>
-    ''' The consumer's data of the CF-e may be edited (as before a sale is sent) while the CF-e was not authorised yet;
-    ''' otherwise the screen says so.
-    ''' </summary>
-    Public Function Permite_Dados_Cliente_SAT(Tela As Object, Controlador_Movimento As Classe_Movimento) As Boolean
-        If Controlador_Movimento.Linha.Ordem = 0 Then Return True
+    ''' <summary>The movement's CF-e (model 59), its fiscal documents read again, when it holds an access key; else Nothing.</summary>
+    Private Function CFe_Com_Chave(Controlador_Movimento As Classe_Movimento) As Movimento_Documentos_Fiscais
         Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
         Dim CFe = Controlador_Movimento.Controlador_Documentos_Fiscais.Resumo_Documento("59")
-        If CFe IsNot Nothing AndAlso Not String.IsNullOrEmpty(CFe.Chave_Acesso) Then
-            Avisar(Tela, "SAT já foi autorizado.")
-            Return False
-        End If
+        Return If(CFe Is Nothing OrElse String.IsNullOrEmpty(CFe.Chave_Acesso), Nothing, CFe)
+    End Function
+
+    ''' <summary>
+    ''' Whether the written movement's CF-e was authorised already (then the screen says so): the SAT sending and the
+    ''' consumer's data of the CF-e (as before a sale is sent) are refused then.
+    ''' </summary>
+    Public Function SAT_Autorizado(Tela As Object, Controlador_Movimento As Classe_Movimento) As Boolean
+        If Controlador_Movimento.Linha.Ordem = 0 OrElse CFe_Com_Chave(Controlador_Movimento) Is Nothing Then Return False
+        Avisar(Tela, "SAT já foi autorizado.")
         Return True
     End Function
 

@@ -507,11 +507,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
                 Exit Sub
             End If
 
-            Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
-            If Controlador_Movimento.Controlador_Documentos_Fiscais.Tem_Documento("59") AndAlso Controlador_Movimento.Controlador_Documentos_Fiscais.Resumo_Documento("59").Chave_Acesso <> "" Then
-                Exibir_Dialogo("Atenção", "SAT já foi autorizado.", Retorna_Objeto_Foco_Aba_Atual)
-                Exit Sub
-            End If
+            If Modulo_Movimento_Saida.SAT_Autorizado(Me, Controlador_Movimento) Then Exit Sub
 
             Dim Container_Raiz As System.Windows.Controls.Grid = Tela_Raiz
             Dim Container_Em_Si As System.Windows.Controls.Grid = Tela_Em_Si
@@ -1311,7 +1307,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     End Sub
 
     Private Sub B_SAT_Dados_Cliente_MouseUp() Handles B_SAT_Dados_Cliente.MouseUp
-        If Not Modulo_Movimento_Saida.Permite_Dados_Cliente_SAT(Me, Controlador_Movimento) Then Exit Sub
+        If Modulo_Movimento_Saida.SAT_Autorizado(Me, Controlador_Movimento) Then Exit Sub
         If Controlador_Movimento.Controlador_Cli_For.Linha.Cliente_Balcao Then Edita_Cli_Balcao(AddressOf FocusProductSearch) Else Edita_Cli_For(AddressOf FocusProductSearch)
     End Sub
 
