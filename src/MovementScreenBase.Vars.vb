@@ -176,6 +176,12 @@ Partial Public MustInherit Class MovementScreenBase
         B_Gravar_MouseUp()
     End Sub
 
+    ''' <summary>
+    ''' Set by the screens whose confirmed receipt saves the movement first: once it is written and effected, the receipt
+    ''' of the accounts its settlement wrote follows; cleared when that save ends.
+    ''' </summary>
+    Protected _Recibo_Apos_Gravar As Boolean
+
     Private Sub _UC_Recebimento_Pagamento_Confirmou() Handles _UC_Recebimento_Pagamento.Confirmou
         Confirmou_Recebimento_Pagamento()
     End Sub

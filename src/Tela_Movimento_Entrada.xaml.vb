@@ -809,6 +809,13 @@ Public Class Tela_Movimento_Entrada
             Exit Sub
         End If
 
+        Mostrar_Recibo()
+
+    End Sub
+
+    ''' <summary>The receipt of the accounts the effected entry's settlement wrote, as OBRIGATORIEDADE_IMPRESSAO_RECIBO says.</summary>
+    Private Sub Mostrar_Recibo()
+
         Dim Acao_Sem_Recibo As New UiCallback(
             Sub()
 
@@ -2340,11 +2347,9 @@ Public Class Tela_Movimento_Entrada
     ''' referenced document yet, the referenced-document screen opens. Invoice tracking restarts
     ''' whatever the outcome.
     ''' </summary>
-    Private _Recibo_Apos_Gravar As Boolean
-
     Protected Overrides Sub Finalizou_Realiza_Gravacao(Sucesso As Boolean)
 
-        If Sucesso AndAlso _Recibo_Apos_Gravar AndAlso Me.Controlador_Movimento.Linha.Efetivado_Financeiro Then Confirmou_Recebimento_Pagamento()
+        If Sucesso AndAlso _Recibo_Apos_Gravar AndAlso Me.Controlador_Movimento.Linha.Efetivado_Financeiro Then Mostrar_Recibo()
         _Recibo_Apos_Gravar = False
 
         If Sucesso AndAlso

@@ -169,9 +169,6 @@ Partial Public Class Tela_Movimento_Saida
 
     End Sub
 
-    ''' <summary>Set when the receipt was confirmed: once the sale is written and effected, its receipt follows.</summary>
-    Private _Recibo_Apos_Gravar As Boolean
-
     ''' <summary>
     ''' After a confirmed receipt, the receipt of the accounts the sale's settlement wrote (CashWithdrawalGuard.ShowReceipt)
     ''' follows as OBRIGATORIEDADE_IMPRESSAO_RECIBO says: Imprimir opens it, Perguntar asks first; the chain goes on when
