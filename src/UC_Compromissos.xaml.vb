@@ -60,21 +60,23 @@ Public Class UC_Compromissos
         ' Must follow the assignment above, because reading Controlador goes through Tela_Pai.
         Me.DataContext = Controlador
 
-        ' The user's appointments are reminded of as they fall due, checked each minute while the board is up.
-        Lembrar_Compromissos()
-        _Lembrete.Start()
+        ' The user's appointments are reminded of as they fall due, checked each minute from the first board on by one
+        ' check for the session, which a later board does not start again.
+        If Not _Lembrete.IsEnabled Then _Lembrete.Start()
     End Sub
 
-    Private WithEvents _Lembrete As New System.Windows.Threading.DispatcherTimer With {.Interval = TimeSpan.FromMinutes(1)}
-    Private ReadOnly _Controlador_Lembrete As New Classe_Compromissos
-    Private ReadOnly _Lembrados As New HashSet(Of Integer)
+    Private Shared WithEvents _Lembrete As New System.Windows.Threading.DispatcherTimer With {.Interval = TimeSpan.Zero}
+    Private Shared ReadOnly _Controlador_Lembrete As New Classe_Compromissos
+    Private Shared ReadOnly _Lembrados As New HashSet(Of Integer)
 
-    Private Sub _Lembrete_Tick(sender As Object, e As EventArgs) Handles _Lembrete.Tick
+    ''' <summary>The first tick (as soon as the board is up) checks the appointments, the next ones each minute.</summary>
+    Private Shared Sub _Lembrete_Tick(sender As Object, e As EventArgs) Handles _Lembrete.Tick
+        _Lembrete.Interval = TimeSpan.FromMinutes(1)
         Lembrar_Compromissos()
     End Sub
 
     ''' <summary>Opens the reminder (Tela_Compromissos_Lembrar) of each of the user's appointments due and not reminded yet.</summary>
-    Private Sub Lembrar_Compromissos()
+    Private Shared Sub Lembrar_Compromissos()
         Try
             For Each Compromisso In _Controlador_Lembrete.Compromissos_A_Lembrar(Ambiente.Usuario_Atual.Instancia.Ordem)
                 If _Lembrados.Add(Compromisso.Ordem) Then
