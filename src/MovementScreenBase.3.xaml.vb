@@ -328,8 +328,8 @@ Partial Public MustInherit Class MovementScreenBase
     ''' <summary>With its NFS-e data saved, the movement's NFS-e is sent from its sending screen.</summary>
     Private Sub _Tela_Dados_NFSe_Gravou() Handles _Tela_Dados_NFSe.Gravou
         Dim Tela_NFSe = Instancia_Tela_Enviar_NFSe(Tela_Raiz, Tela_Em_Si)
-        Tela_NFSe.Ordem_Movimento = Controlador_Movimento.Linha.Ordem
-        Exibir_Tela(Tela_NFSe, Tela_Raiz, Tela_Em_Si)
+        Dim Ordem As Integer = Controlador_Movimento.Linha.Ordem
+        Exibir_Tela(Tela_NFSe, Tela_Raiz, Tela_Em_Si, CallBack:=Sub() Tela_NFSe.Enviar_NFSe_Movimento(Ordem))
     End Sub
 
 #End Region

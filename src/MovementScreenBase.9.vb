@@ -297,7 +297,7 @@ Partial Public MustInherit Class MovementScreenBase
             End If
             Dim Movimento_SAT As Tela_Enviar_SAT = Instancia_Tela_Enviar_SAT(Container_Raiz, Container_Em_Si)
             Movimento_SAT.Controlador = Controlador_Movimento.Controlador_Movimento_SAT
-            Modulo_Animacoes.Exibir_Tela(Movimento_SAT, Container_Raiz, Container_Em_Si)
+            Modulo_Animacoes.Exibir_Tela(Movimento_SAT, Container_Raiz, Container_Em_Si, CallBack:=AddressOf Movimento_SAT.Enviar_CFe)
         Catch ex As Exception
             Exibir_Dialogo("Atenção", ex.Message, Retorna_Objeto_Foco_Aba_Atual)
         End Try

@@ -116,12 +116,6 @@ Partial Public Class Tela_Enviar_NFSe
         End If
     End Sub
 
-    ''' <summary>
-    ''' The movement whose NFS-e this screen sends as it is shown (the movement screen's NFS-e, once its data are
-    ''' saved); 0 when the screen only shows the batch sending's results.
-    ''' </summary>
-    Public Property Ordem_Movimento As Integer
-
     Private Sub Tela_Enviar_NFSe_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         ' DataContext is set again on Loaded so that a Controlador assigned after construction
         ' is picked up once the control is shown.
@@ -131,16 +125,13 @@ Partial Public Class Tela_Enviar_NFSe
 
         ' Foca
         Me.MoveFocus(New Input.TraversalRequest(Input.FocusNavigationDirection.Next))
-
-        If Ordem_Movimento <> 0 Then
-            Dim Ordem As Integer = Ordem_Movimento
-            Ordem_Movimento = 0
-            Enviar_NFSe_Movimento(Ordem)
-        End If
     End Sub
 
-    ''' <summary>Makes the movement's RPS and sends it to the city; the city's answer (or refusal) is listed.</summary>
-    Private Sub Enviar_NFSe_Movimento(Ordem As Integer)
+    ''' <summary>
+    ''' Makes the movement's RPS and sends it to the city; the city's answer (or refusal) is listed. The movement screen
+    ''' starts it once the screen is shown (its NFS-e data saved); the batch sending only shows its results here.
+    ''' </summary>
+    Public Sub Enviar_NFSe_Movimento(Ordem As Integer)
         Titulo.Text = "Enviar NFS-e"
         Controlador.Enviar_NFSe_Movimento(Ordem)
         If Controlador.Lista_Erros.Count > 0 Then

@@ -107,21 +107,13 @@ Public Class Tela_Enviar_SAT
 
         Me.MoveFocus(New TraversalRequest(FocusNavigationDirection.Next))
 
-        If _Enviar_Ao_Abrir Then
-            _Enviar_Ao_Abrir = False
-            Enviar_CFe()
-        End If
-
     End Sub
 
     ''' <summary>
-    ''' Opened by the sale's SAT button, the screen sends the sale's CF-e as it is shown; opened for the extract or the
-    ''' e-mail of the CF-e (Imprimir_Danfe, B_Email_Click called before it is shown), it sends nothing.
+    ''' Sends the sale's CF-e to the SAT; the device's answer (or its failure) is listed and shown. The sale's SAT button
+    ''' starts it once the screen is shown; opened for the extract or the e-mail of the CF-e, the screen sends nothing.
     ''' </summary>
-    Private _Enviar_Ao_Abrir As Boolean = True
-
-    ''' <summary>Sends the sale's CF-e to the SAT; the device's answer (or its failure) is listed and shown.</summary>
-    Private Async Sub Enviar_CFe()
+    Public Async Sub Enviar_CFe()
 
         Dim Erro As String = ""
         Try
@@ -172,7 +164,6 @@ Public Class Tela_Enviar_SAT
     ''' </summary>
     Public Sub Imprimir_Danfe()
 
-        _Enviar_Ao_Abrir = False
         Call Me.B_Danfe_Click()
 
     End Sub
@@ -219,7 +210,6 @@ Public Class Tela_Enviar_SAT
 
     Public Sub B_Email_Click() Handles B_Email.Click
 
-        _Enviar_Ao_Abrir = False
         Dim Email_Permissao_Venda As New Classe_Movimento_SAT_Permissoes_Email
 
         ' Permission is checked before any fiscal document lookup.
