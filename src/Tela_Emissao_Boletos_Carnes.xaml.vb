@@ -296,13 +296,13 @@ Public Class Tela_Emissao_Boletos_Carnes
 
 
                 ' The carnês print in the booklet layout the library holds, the same on a matrix printer.
-                Await Gerar_Boletos_Contas(Erros_Anteriores)
-
                 If Carne_Matricial Then
 
-                    If Erros_Anteriores.Count > 0 Then Await Aguarde.Show("Atenção", "Ocorreram os seguintes erros:" & vbNewLine & vbNewLine & String.Join(vbNewLine, Erros_Anteriores))
+                    Await Impressao_Carne()
 
                 Else
+
+                    Await Gerar_Boletos_Contas(Erros_Anteriores)
 
                     Dim Contador As Integer = 0
 
