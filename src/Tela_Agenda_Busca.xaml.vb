@@ -74,8 +74,7 @@ Partial Public Class DockableScreen
 	''' </summary>
 	Private Function Abre_Cadastro(Registro As Agenda) As Tela_Busca_Simples(Of S9DbContext, Agenda, Agenda_Detalhes, Classe_Agenda, Tela_Agenda)
 		Dim Cadastro As New Tela_Busca_Simples(Of S9DbContext, Agenda, Agenda_Detalhes, Classe_Agenda, Tela_Agenda)(Tela_Raiz, Tela_Em_Si, Registro)
-		_Tela_Agenda = Cadastro.Tela_Edicao
-		AddHandler _Tela_Agenda.Unloaded, Sub() Buscar_Clicou_Lupa(Me, New RoutedEventArgs)
+		AddHandler Cadastro.Tela_Edicao.Unloaded, Sub() Buscar_Clicou_Lupa(Me, New RoutedEventArgs)
 		Return Cadastro
 	End Function
 
