@@ -14,11 +14,12 @@ Public Class Menu_UC_Boas_Vindas
         Grid_Noticias.Children.Add(_Noticias)
     End Sub
 
-    Private Sub Menu_UC_Boas_Vindas_Loaded(sender As Object, e As System.Windows.RoutedEventArgs) Handles Me.Loaded
-        Static Iniciado As Boolean
-        If Iniciado Then Exit Sub
-        Iniciado = True
-        Mostrar_Noticias()
+    Private _Iniciado As Boolean
+
+    Private Async Sub Menu_UC_Boas_Vindas_Loaded(sender As Object, e As System.Windows.RoutedEventArgs) Handles Me.Loaded
+        If _Iniciado Then Exit Sub
+        _Iniciado = True
+        Await Mostrar_Noticias()
         _Verificador.Inicia_Verificador()
     End Sub
 
@@ -30,13 +31,17 @@ Public Class Menu_UC_Boas_Vindas
         Dispatcher.BeginInvoke(Sub() Mostrar_Noticias())
     End Sub
 
-    ''' <summary>Shows the news kept locally (a database out of reach shows none).</summary>
-    Private Sub Mostrar_Noticias()
+    ''' <summary>
+    ''' Shows the news kept locally (a database out of reach shows none): they are read off the UI thread, and the news
+    ''' panel's list is refreshed on it.
+    ''' </summary>
+    Private Async Function Mostrar_Noticias() As Task
         Try
-            Classe_Noticia.Instancia.Pesquisar()
+            Await Task.Run(Sub() Classe_Noticia.Instancia.Pesquisar())
+            Classe_Noticia.Instancia.Envia_Propriedade_Alterada("Noticias_Pagina")
         Catch ex As Exception
             JaltaRio_Funcoes.ISDebug.Print(ex, "Mostrar_Noticias")
         End Try
-    End Sub
+    End Function
 
 End Class
