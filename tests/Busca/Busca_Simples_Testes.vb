@@ -18,7 +18,7 @@ Public Class Busca_Simples_Testes
         Public Texto_Pesquisado As String
 
         Public Sub New()
-            MyBase.New("Data Source=sem_servidor;Initial Catalog=teste", "")
+            MyBase.New(Sem_Servidor.Conexao, "")
         End Sub
 
         Public Overloads Sub Pesquisar(Texto As String) Implements IClasse_Dados_Busca_Simples.Pesquisar

@@ -48,7 +48,7 @@ Public Class JaltaRioClasse_Dados_Testes
     End Class
 
     Private Shared Function Dados_Teste() As JaltaRioClasse_Dados(Of Linha_Teste, Contexto_Teste)
-        Return New JaltaRioClasse_Dados(Of Linha_Teste, Contexto_Teste)("Data Source=sem_servidor;Initial Catalog=teste", "")
+        Return New JaltaRioClasse_Dados(Of Linha_Teste, Contexto_Teste)(Sem_Servidor.Conexao, "")
     End Function
 
     <Fact>

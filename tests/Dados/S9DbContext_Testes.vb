@@ -8,7 +8,7 @@ Public Class S9DbContext_Testes
     <Fact>
     Public Sub Modelo_Tem_Uma_Tabela_Por_Entidade_Com_A_Chave_Ordem()
         Versao_Fixa.Registrar()
-        Using Contexto As New S9DbContext("Data Source=sem_servidor;Initial Catalog=teste")
+        Using Contexto As New S9DbContext(Sem_Servidor.Conexao)
             Dim Objetos = DirectCast(Contexto, IObjectContextAdapter).ObjectContext
             Dim Tabelas = Objetos.MetadataWorkspace.GetItems(Of EntityContainer)(DataSpace.CSpace).Single().BaseEntitySets.OfType(Of EntitySet)().ToList()
 

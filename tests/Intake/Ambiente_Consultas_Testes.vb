@@ -14,7 +14,7 @@ Public Class Ambiente_Consultas_Testes
         Dim Filial_Anterior = Ambiente.Filial_Atual.Instancia
         Try
             Ambiente.Filial_Atual.Instancia = New Filiais With {.Ordem = 3}
-            Using Contexto As New S9DbContext("Data Source=sem_servidor;Initial Catalog=teste")
+            Using Contexto As New S9DbContext(Sem_Servidor.Conexao)
                 Dim Consulta = Contexto.Set(Of Caixas)().Where(Function(C) C.Ordem_Filial = CType(Ambiente.Filial_Atual.Instancia, S9_Classe_Dados.Filiais).Ordem)
                 Assert.Contains("@p__linq__0", Consulta.ToString())
             End Using

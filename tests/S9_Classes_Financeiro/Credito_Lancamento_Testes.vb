@@ -28,7 +28,7 @@ Public Class Credito_Lancamento_Testes
     Private Class Credito_Sem_Servidor
         Inherits Classe_Financeiro_Credito_Lancamento
         Protected Overrides Function Criar_Contexto() As S9DbContext
-            Return S9DbContext.Conectar(New SqlConnection("Data Source=sem_servidor;Initial Catalog=teste"), "")
+            Return S9DbContext.Conectar(New SqlConnection(Sem_Servidor.Conexao), "")
         End Function
     End Class
 

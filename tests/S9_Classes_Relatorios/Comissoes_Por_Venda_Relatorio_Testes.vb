@@ -34,7 +34,7 @@ Public Class Comissoes_Por_Venda_Relatorio_Testes
     <Fact>
     Public Sub Comissionado_Filtrado_E_Lido_Pelos_Itens()
         Versao_Fixa.Registrar()
-        Using Contexto As New S9DbContext("Data Source=sem_servidor;Initial Catalog=teste")
+        Using Contexto As New S9DbContext(Sem_Servidor.Conexao)
             ' The movement keeps no commissioned person: the search asks its items (it translates, and reads them).
             Dim Sql = Classe_Comissoes_Por_Venda_Relatorio.Consulta_Vendas(Contexto, 1, Date.Today, Date.Today.AddDays(1), 0, 9).ToString()
             Assert.Contains("View_Movimento_Prod_Serv", Sql)

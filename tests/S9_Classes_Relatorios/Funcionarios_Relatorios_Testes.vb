@@ -35,7 +35,7 @@ Public Class Funcionarios_Relatorios_Testes
         Assert.Equal({"ANA", "CARLOS", "EVA"}, Classe_Funcionarios_Relatorio.Escolher(Funcionarios.AsQueryable(), Regras.AsQueryable(), 0, 7, 0, 0, 0, 0).Select(Function(F) F.Nome))
 
         Versao_Fixa.Registrar()
-        Using Contexto As New S9DbContext("Data Source=sem_servidor;Initial Catalog=teste")
+        Using Contexto As New S9DbContext(Sem_Servidor.Conexao)
             Dim Sql = Classe_Funcionarios_Relatorio.Escolher(Contexto.Set(Of Funcionarios)(), Contexto.Set(Of Funcionarios_Filiais)(), 0, 7, 0, 0, 0, 0).ToString()
             Assert.Contains("Funcionarios_Filiais", Sql)
         End Using

@@ -24,7 +24,7 @@ Public Class Verificacao_Logica_Banco_Dados_Testes
         Assert.Equal({101, 104}, Erros.Sequencias_Efetivadas_Sem_Financeiro_De(Movimentos, Contas, Registros, Nothing, Nothing).Select(Function(S) S.Sequencia))
         Assert.Equal({104}, Erros.Sequencias_Efetivadas_Sem_Financeiro_De(Movimentos, Contas, Registros, Dia.AddDays(1), Dia.AddDays(5)).Select(Function(S) S.Sequencia))
 
-        Using Contexto As New S9DbContext("Data Source=sem_servidor;Initial Catalog=teste")
+        Using Contexto As New S9DbContext(Sem_Servidor.Conexao)
             Dim Sql = Erros.Sequencias_Efetivadas_Sem_Financeiro_De(Contexto.Set(Of Movimento)(), Contexto.Set(Of Financeiro_Contas)(),
                                                                     Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)(), Dia, Dia).ToString()
             Assert.Contains("Ordem_Movimento", Sql)
