@@ -1,6 +1,4 @@
-Imports System.Data.Entity.Infrastructure
 Imports System.Text.RegularExpressions
-Imports S9_Classe_Dados
 Imports Xunit
 
 ''' <summary>
@@ -11,11 +9,7 @@ Public Class Campos_Ligados_Testes
 
     <Fact>
     Public Sub Campos_Dos_Paineis_Sao_Colunas_Da_Tabela()
-        Versao_Fixa.Registrar()
-        Dim Script As String
-        Using Contexto As New S9DbContext(Sem_Servidor.Conexao)
-            Script = DirectCast(Contexto, IObjectContextAdapter).ObjectContext.CreateDatabaseScript()
-        End Using
+        Dim Script = Sem_Servidor.Esquema
         Dim Fontes = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Campos_Ligados_Testes).Assembly.Location), "..", "..", "..", "..", "src")
         Dim Paineis As New Dictionary(Of String, String) From {
             {"UC_Cli_For_Credito", "Cli_For"}, {"UC_Cli_For_Cadastro_Empresarial", "Cli_For"}, {"UC_Cli_For_Adicionais", "Cli_For"},

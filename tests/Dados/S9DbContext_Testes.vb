@@ -19,19 +19,16 @@ Public Class S9DbContext_Testes
 
     <Fact>
     Public Sub Esquema_Criado_Tem_O_Gatilho_Dos_Produtos_E_A_Tabela_Liberada_A_Cada_Funcionario()
-        Versao_Fixa.Registrar()
-        Using Contexto As New S9DbContext(Sem_Servidor.Conexao)
-            Dim Script = DirectCast(Contexto, IObjectContextAdapter).ObjectContext.CreateDatabaseScript()
+        Dim Script = Sem_Servidor.Esquema
 
-            ' The product register deletes with DISABLE / ENABLE TRIGGER tg_Prod_Serv_Invalido ON Prod_Serv.
-            Assert.Contains("create table [dbo].[Prod_Serv] (", Script)
-            Assert.Contains(S9DbContext.Gatilhos, Function(G) G.StartsWith("CREATE TRIGGER tg_Prod_Serv_Invalido ON Prod_Serv INSTEAD OF DELETE "))
-            ' A movement's search row is written under the movement's own key, which the searches open it by.
-            Assert.Matches("(?i)create table \[dbo\]\.\[Movimento\] \(\s*\[Ordem\] \[int\] not null identity", Script)
-            Assert.Matches("(?i)create table \[dbo\]\.\[View_Movimento_Pesquisa\] \(\s*\[Ordem\] \[int\] not null,", Script)
-            ' Releasing a price table to every employee writes the table's Ordem once per employee.
-            Assert.Matches("create table \[dbo\]\.\[View_Funcionarios_Tab_Bloqueadas_Tabelas_Preco\] \(\s+\[Ordem\] \[int\] not null,[^;]*primary key \(\[Ordem\], \[Ordem_Funcionario\]\)", Script)
-        End Using
+        ' The product register deletes with DISABLE / ENABLE TRIGGER tg_Prod_Serv_Invalido ON Prod_Serv.
+        Assert.Contains("create table [dbo].[Prod_Serv] (", Script)
+        Assert.Contains(S9DbContext.Gatilhos, Function(G) G.StartsWith("CREATE TRIGGER tg_Prod_Serv_Invalido ON Prod_Serv INSTEAD OF DELETE "))
+        ' A movement's search row is written under the movement's own key, which the searches open it by.
+        Assert.Matches("(?i)create table \[dbo\]\.\[Movimento\] \(\s*\[Ordem\] \[int\] not null identity", Script)
+        Assert.Matches("(?i)create table \[dbo\]\.\[View_Movimento_Pesquisa\] \(\s*\[Ordem\] \[int\] not null,", Script)
+        ' Releasing a price table to every employee writes the table's Ordem once per employee.
+        Assert.Matches("create table \[dbo\]\.\[View_Funcionarios_Tab_Bloqueadas_Tabelas_Preco\] \(\s+\[Ordem\] \[int\] not null,[^;]*primary key \(\[Ordem\], \[Ordem_Funcionario\]\)", Script)
     End Sub
 
     <Fact>

@@ -1,5 +1,7 @@
 Imports System.Data.Common
+Imports System.Data.Entity.Infrastructure
 Imports System.Data.Entity.Infrastructure.Interception
+Imports S9_Classe_Dados
 
 ''' <summary>
 ''' Runs the program's own data access with no server: while it is in use, a connection to the server "sem_servidor"
@@ -10,6 +12,21 @@ Public Class Sem_Servidor
     Implements IDbConnectionInterceptor, IDbCommandInterceptor, IDisposable
 
     Public Const Conexao As String = "Data Source=sem_servidor;Initial Catalog=teste"
+
+    ''' <summary>The schema the model creates (the CREATE script of a context over Conexao, never opened), made once.</summary>
+    Public Shared ReadOnly Property Esquema As String
+        Get
+            Return _Esquema.Value
+        End Get
+    End Property
+
+    Private Shared ReadOnly _Esquema As New Lazy(Of String)(
+        Function()
+            Versao_Fixa.Registrar()
+            Using Contexto As New S9DbContext(Conexao)
+                Return DirectCast(Contexto, IObjectContextAdapter).ObjectContext.CreateDatabaseScript()
+            End Using
+        End Function)
 
     Public ReadOnly Property Comandos As New List(Of String)
 
