@@ -21,12 +21,9 @@ Public Class Comissoes_Por_Venda_Relatorio_Testes
         Assert.Equal({"ANA", "ANA", "BIA", "BIA"}, Linhas.Select(Function(L) L.Vendedor))
         Assert.Equal({10, 11, 10, 11}, Linhas.Select(Function(L) L.Sequencia))
         Assert.Equal({15D, 0.8D, 3D, 0D}, Linhas.Select(Function(L) L.Comissao))
-    End Sub
 
-    <Fact>
-    Public Sub Somente_As_Vendas_Do_Tipo_E_Do_Vendedor_Escolhidos()
-        Dim Vendedores = {Ana, Bia}.ToDictionary(Function(F) F.Ordem)
-        Dim Linhas = Classe_Comissoes_Por_Venda_Relatorio.Calcular(Vendas(), Vendedores, New Dictionary(Of Integer, Cli_For), 2, Classe_Comissoes_Por_Venda_Relatorio.A_Prazo)
+        ' Only the sales of the kind and of the seller chosen.
+        Linhas = Classe_Comissoes_Por_Venda_Relatorio.Calcular(Vendas(), Vendedores, New Dictionary(Of Integer, Cli_For), 2, Classe_Comissoes_Por_Venda_Relatorio.A_Prazo)
         Assert.Equal({11}, Linhas.Select(Function(L) L.Sequencia))
         Assert.Equal("A Prazo", Linhas.Single().Forma)
     End Sub
