@@ -412,6 +412,34 @@ Public Module Modulo_Movimento_Saida
         Return False
     End Function
 
+    ''' <summary>
+    ''' Prints (Imprimir, given the printer) on the computer's default printer (Impressora_Padrao) or on the one the user
+    ''' picks (a blank choice cancels quietly), in the fade-in callback of a wait indicator over the screen, where its
+    ''' errors are caught: the indicator is hidden once the report opened or failed; an empty list runs Lista_Vazia,
+    ''' any other error shows its message.
+    ''' </summary>
+    Public Sub Imprimir_Com_Espera(Tela As Object, Impressora_Padrao As String, Imprimir As Action(Of String), Lista_Vazia As Action(Of Exception))
+        Dim Impressora As String = Impressora_Padrao
+        If String.IsNullOrWhiteSpace(Impressora) Then
+            Impressora = Relatorio.Mostrar_Tela_Selecionar_Impressora().Nome
+            If String.IsNullOrWhiteSpace(Impressora) Then Exit Sub
+        End If
+        Dim UC_Espera As New S9_Funcoes.Espera_Circular
+        S9_Funcoes.Modulo_Animacoes.Exibir_Tela(UC_Espera, Tela.Tela_Raiz, Tela.Tela_Em_Si, False, 300, 0, True,
+                                                Sub()
+                                                    Try
+                                                        Imprimir(Impressora)
+                                                        S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
+                                                    Catch ex As S9_Excecao.Excecoes.Validacao.Lista_Esta_Vazia
+                                                        S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
+                                                        Lista_Vazia(ex)
+                                                    Catch ex As Exception
+                                                        S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
+                                                        Avisar(Tela, ex.Message)
+                                                    End Try
+                                                End Sub)
+    End Sub
+
 #Region "Fiscal documents' menu entries"
 
     ''' <summary>Shows the message on the screen, the focus going back to its current tab.</summary>
@@ -504,9 +532,8 @@ Public Module Modulo_Movimento_Saida
     ''' </summary>
     Public Function CFe_Emitido(Tela As Object, Controlador_Movimento As Classe_Movimento) As Movimento_Documentos_Fiscais
         If Not Movimento_Gravado(Tela, Controlador_Movimento) Then Return Nothing
-        Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
-        Dim CFe = Controlador_Movimento.Controlador_Documentos_Fiscais.Resumo_Documento("59")
-        If CFe Is Nothing OrElse String.IsNullOrEmpty(CFe.Chave_Acesso) Then
+        Dim CFe = CFe_Com_Chave(Controlador_Movimento)
+        If CFe Is Nothing Then
             Avisar(Tela, "SAT não emitido.")
             Return Nothing
         End If
@@ -549,18 +576,20 @@ Public Module Modulo_Movimento_Saida
         Tela.Grava_Log_V2(Util.Log.Enum.Acao_INTERMEDIARIO.IMPRESSAO_VISUALIZACAO, "Consultou SAT")
     End Sub
 
-    ''' <summary>
-    ''' The consumer's data of the CF-e may be edited (as before a sale is sent) while the CF-e was not authorised yet;
-    ''' otherwise the screen says so.
-    ''' </summary>
-    Public Function Permite_Dados_Cliente_SAT(Tela As Object, Controlador_Movimento As Classe_Movimento) As Boolean
-        If Controlador_Movimento.Linha.Ordem = 0 Then Return True
+    ''' <summary>The movement's CF-e (model 59), its fiscal documents read again, when it holds an access key; else Nothing.</summary>
+    Private Function CFe_Com_Chave(Controlador_Movimento As Classe_Movimento) As Movimento_Documentos_Fiscais
         Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
         Dim CFe = Controlador_Movimento.Controlador_Documentos_Fiscais.Resumo_Documento("59")
-        If CFe IsNot Nothing AndAlso Not String.IsNullOrEmpty(CFe.Chave_Acesso) Then
-            Avisar(Tela, "SAT já foi autorizado.")
-            Return False
-        End If
+        Return If(CFe Is Nothing OrElse String.IsNullOrEmpty(CFe.Chave_Acesso), Nothing, CFe)
+    End Function
+
+    ''' <summary>
+    ''' Whether the written movement's CF-e was authorised already (then the screen says so): the SAT sending and the
+    ''' consumer's data of the CF-e (as before a sale is sent) are refused then.
+    ''' </summary>
+    Public Function SAT_Autorizado(Tela As Object, Controlador_Movimento As Classe_Movimento) As Boolean
+        If Controlador_Movimento.Linha.Ordem = 0 OrElse CFe_Com_Chave(Controlador_Movimento) Is Nothing Then Return False
+        Avisar(Tela, "SAT já foi autorizado.")
         Return True
     End Function
 

@@ -507,11 +507,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
                 Exit Sub
             End If
 
-            Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
-            If Controlador_Movimento.Controlador_Documentos_Fiscais.Tem_Documento("59") AndAlso Controlador_Movimento.Controlador_Documentos_Fiscais.Resumo_Documento("59").Chave_Acesso <> "" Then
-                Exibir_Dialogo("Atenção", "SAT já foi autorizado.", Retorna_Objeto_Foco_Aba_Atual)
-                Exit Sub
-            End If
+            If Modulo_Movimento_Saida.SAT_Autorizado(Me, Controlador_Movimento) Then Exit Sub
 
             Dim Container_Raiz As System.Windows.Controls.Grid = Tela_Raiz
             Dim Container_Em_Si As System.Windows.Controls.Grid = Tela_Em_Si
@@ -521,7 +517,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
             End If
             Dim Movimento_SAT As Tela_Enviar_SAT = Instancia_Tela_Enviar_SAT(Container_Raiz, Container_Em_Si)
             Movimento_SAT.Controlador = Controlador_Movimento.Controlador_Movimento_SAT
-            Exibir_Tela(Movimento_SAT, Container_Raiz, Container_Em_Si)
+            Exibir_Tela(Movimento_SAT, Container_Raiz, Container_Em_Si, CallBack:=AddressOf Movimento_SAT.Enviar_CFe)
         Catch ex As Exception
             Exibir_Dialogo("Atenção", ex.Message, Retorna_Objeto_Foco_Aba_Atual)
         End Try
@@ -628,35 +624,14 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     End Sub
 
     Private Sub Impressao_Carne_Customizada(Ordem_Layout As Int32, Optional Carne_Matricial As Boolean = False)
-        ' One copy per account of the booklet kinds the sale's settlement made.
+        ' One copy per account of the booklet kinds the sale's settlement made, on the computer's default booklet printer.
         Dim Tipos_Conta As List(Of String) = Classe_Financeiro_Contas_Filtros_v2.Codigos_Carne()
-        ' The computer's default booklet printer; if blank the user is asked, and a blank choice
-        ' cancels without any message.
-        Dim Modelo_Impresso As String = S9_Ambiente.Ambiente.Computador_Atual.Impressora_Padrao_Carnes
-        Dim UC_Espera = New Espera_Circular
-
-        If String.IsNullOrWhiteSpace(Modelo_Impresso) Then
-            Modelo_Impresso = Relatorio.Mostrar_Tela_Selecionar_Impressora().Nome
-            If String.IsNullOrWhiteSpace(Modelo_Impresso) Then Exit Sub
-        End If
-        ' The printing runs in the fade-in callback, so its errors are caught there.
-        Modulo_Animacoes.Exibir_Tela(UC_Espera, Me.Tela_Raiz, Me.Tela_Em_Si, False, 300, 0, True,
-                                     New Animacoes.Opacidade_CallBack(Sub()
-                                                                          Try
-                                                                              Modulo_Relatorios.Imprimir_Relatorio_Paginado_v2(Tipos_Relatorio.Tipo_Movimento_Financeiro,
-                                                                                                                                Modelo_Impresso, "", Ordem_Layout,
-                                                                                                                                False, True, Carne_Matricial, Ordem_Movimento:=Controlador_Movimento.Linha.Ordem,
-                                                                                                                                Tipos_Conta:=Tipos_Conta)
-                                                                              Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
-                                                                          Catch ex As S9_Excecao.Excecoes.Validacao.Lista_Esta_Vazia
-                                                                              ' The wait indicator was already shown, so it is hidden before the message appears.
-                                                                              Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
-                                                                              ShowNoCarneSelectedDialog()
-                                                                          Catch ex As Exception
-                                                                              Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
-                                                                              Exibir_Dialogo("Atenção", ex.Message, Retorna_Objeto_Foco_Aba_Atual(), False, Nothing)
-                                                                          End Try
-                                                                      End Sub))
+        Modulo_Movimento_Saida.Imprimir_Com_Espera(Me, S9_Ambiente.Ambiente.Computador_Atual.Impressora_Padrao_Carnes,
+                                                   Sub(Impressora) Modulo_Relatorios.Imprimir_Relatorio_Paginado_v2(Tipos_Relatorio.Tipo_Movimento_Financeiro,
+                                                                                                                          Impressora, "", Ordem_Layout,
+                                                                                                                          False, True, Carne_Matricial, Ordem_Movimento:=Controlador_Movimento.Linha.Ordem,
+                                                                                                                          Tipos_Conta:=Tipos_Conta),
+                                                   Sub(ex) ShowNoCarneSelectedDialog())
     End Sub
 
     ''' <summary>
@@ -1226,32 +1201,14 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     End Sub
 
     ''' <summary>
-    ''' Prints on the computer's default ticket printer, or on the one the user picks (a blank choice
-    ''' cancels quietly), behind a wait indicator.
+    ''' Prints the sale's movement on the computer's default ticket printer, or on the one the user picks, behind a
+    ''' wait indicator (the sale screens' shared printing).
     ''' </summary>
     Private Sub Impressao_Ticket_Customizada(Ordem_Layout As Int32, Optional Ticket_Matricial As Boolean = False)
-        Dim UC_Espera As New Espera_Circular
-        Dim pasta_destino As String = Ambiente.Computador_Atual.Impressora_Padrao_Ticket
-        If String.IsNullOrWhiteSpace(pasta_destino) Then
-            pasta_destino = Relatorio.Mostrar_Tela_Selecionar_Impressora.Nome
-            If String.IsNullOrWhiteSpace(pasta_destino) Then Exit Sub
-        End If
-        ' The sale's movement is printed in the fade-in callback, where its errors are caught; the
-        ' wait indicator is hidden once the report opened or failed.
-        Modulo_Animacoes.Exibir_Tela(UC_Espera, Tela_Raiz, Tela_Em_Si, False, 300, 0, True,
-                                     New Animacoes.Opacidade_CallBack(Sub()
-                                                                          Try
-                                                                              Modulo_Relatorios.Imprimir_Relatorio_Paginado_v2(Tipos_Relatorio.Movimento, -1, "", Ordem_Layout,
-                                                                                                                                False, True, pasta_destino, True, Ordem_Movimento:=Controlador_Movimento.Linha.Ordem)
-                                                                              Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
-                                                                          Catch ex As S9_Excecao.Excecoes.Validacao.Lista_Esta_Vazia
-                                                                              Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
-                                                                              Exibir_Dialogo("Atenção", ex.Message)
-                                                                          Catch ex As Exception
-                                                                              Modulo_Animacoes.Ocultar_Tela(UC_Espera, 300, 0, True)
-                                                                              Exibir_Dialogo("Atenção", ex.Message, Retorna_Objeto_Foco_Aba_Atual())
-                                                                          End Try
-                                                                      End Sub))
+        Modulo_Movimento_Saida.Imprimir_Com_Espera(Me, Ambiente.Computador_Atual.Impressora_Padrao_Ticket,
+                                                   Sub(Impressora) Modulo_Relatorios.Imprimir_Relatorio_Paginado_v2(Tipos_Relatorio.Movimento, -1, "", Ordem_Layout,
+                                                                                                                        False, True, Impressora, True, Ordem_Movimento:=Controlador_Movimento.Linha.Ordem),
+                                                   Sub(ex) Exibir_Dialogo("Atenção", ex.Message))
     End Sub
 
 #End Region
@@ -1350,7 +1307,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     End Sub
 
     Private Sub B_SAT_Dados_Cliente_MouseUp() Handles B_SAT_Dados_Cliente.MouseUp
-        If Not Modulo_Movimento_Saida.Permite_Dados_Cliente_SAT(Me, Controlador_Movimento) Then Exit Sub
+        If Modulo_Movimento_Saida.SAT_Autorizado(Me, Controlador_Movimento) Then Exit Sub
         If Controlador_Movimento.Controlador_Cli_For.Linha.Cliente_Balcao Then Edita_Cli_Balcao(AddressOf FocusProductSearch) Else Edita_Cli_For(AddressOf FocusProductSearch)
     End Sub
 
