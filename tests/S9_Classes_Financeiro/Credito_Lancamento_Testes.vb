@@ -40,6 +40,19 @@ Public Class Credito_Lancamento_Testes
         Credito.Nova_Linha()
         Assert.Equal(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Plano_Contas3_Fixos.Credito_Cli_For), Credito.Detalhe_Plano_Contas3.Valor_Chave)
         Assert.Equal(Date.Today, Credito.Linha.Data.Value)
+        Credito.Nova_Linha()
+        Assert.Equal(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Plano_Contas3_Fixos.Credito_Cli_For), Credito.Detalhe_Plano_Contas3.Valor_Chave)
+    End Sub
+
+    ''' <summary>The account chosen before the entry is started (the points converted into credit) stays the entry's.</summary>
+    <Fact>
+    Public Sub Lancamento_Novo_Guarda_A_Conta_Escolhida_Antes()
+        Versao_Fixa.Registrar()
+        Dim Credito As New Credito_Sem_Servidor
+        Credito.Detalhe_Plano_Contas3.Desabilita_Buscas = True
+        Credito.Detalhe_Plano_Contas3.Valor_Chave = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Plano_Contas3_Fixos.Credito_de_Clientes_com_Empresa)
+        Credito.Nova_Linha()
+        Assert.Equal(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Plano_Contas3_Fixos.Credito_de_Clientes_com_Empresa), Credito.Detalhe_Plano_Contas3.Valor_Chave)
     End Sub
 
 End Class

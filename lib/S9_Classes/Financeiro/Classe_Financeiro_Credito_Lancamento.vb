@@ -54,11 +54,17 @@ Public Class Classe_Financeiro_Credito_Lancamento
     ''' <summary>The entry is described by its service order: left blank, its description names the order (Numero_Ordem_Servico).</summary>
     Public Property Descricao_Ordem_Servico As Boolean
 
-    ''' <summary>A new entry of today, posted to the fixed credit account of customers and suppliers (the sale's and service order's credit screens set their own after it).</summary>
+    ''' <summary>
+    ''' A new entry of today, posted to the credit account already chosen (the points converted into credit choose it
+    ''' before) or, with none, to the fixed credit account of customers and suppliers (the sale's and service order's
+    ''' credit screens set their own after it).
+    ''' </summary>
     Public Overrides Sub Nova_Linha()
         MyBase.Nova_Linha()
         Linha.Data = Date.Today
-        Detalhe_Plano_Contas3.Valor_Chave = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Plano_Contas3_Fixos.Credito_Cli_For)
+        If String.IsNullOrWhiteSpace(Convert.ToString(Detalhe_Plano_Contas3.Valor_Chave)) Then
+            Detalhe_Plano_Contas3.Valor_Chave = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Plano_Contas3_Fixos.Credito_Cli_For)
+        End If
     End Sub
 
     ''' <summary>The credit entries of the customer chosen (every customer when none) and of the branch chosen, that pass Filtro_Busca, latest first.</summary>
