@@ -108,6 +108,22 @@ Public Class Classe_Financeiro_Pontos_Lancamento
     End Function
 
     ''' <summary>
+    ''' The points balance of the customer Ordem_Cli_For today (Saldo of his entries, but the entry Excluir_Ordem when
+    ''' given), with the validity of the loyalty settings given (read when not given).
+    ''' </summary>
+    Public Shared Function Saldo_Cliente(Ordem_Cli_For As Integer, Optional Excluir_Ordem As Integer = 0,
+                                         Optional Configuracoes As Classe_Configuracoes_Fidelidade = Nothing) As Decimal
+        If Configuracoes Is Nothing Then
+            Configuracoes = New Classe_Configuracoes_Fidelidade
+            Configuracoes.Pesquisar(NameOf(Configuracoes.Validade_Pontos))
+        End If
+        Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+            Dim Lancamentos = Contexto.Set(Of Fidelidade_Pontos)().AsNoTracking().Where(Function(L) L.Ordem_Cli_For = Ordem_Cli_For AndAlso (Excluir_Ordem = 0 OrElse L.Ordem <> Excluir_Ordem)).ToList()
+            Return Saldo(Lancamentos, Configuracoes.Validade_Pontos, Date.Today)
+        End Using
+    End Function
+
+    ''' <summary>
     ''' The signed points of an entry of Valor points of the kind Valor_Dif ("+" adds, "-" takes); taking more than the
     ''' balance Saldo is refused (Campo_Incorreto, Valor).
     ''' </summary>
@@ -131,18 +147,9 @@ Public Class Classe_Financeiro_Pontos_Lancamento
         If Valor <= 0 Then Throw New Campo_Obrigatorio_Branco("Valor")
 
         If Linha Is Nothing Then MyBase.Nova_Linha()
-        Dim Saldo_Cliente As Decimal = 0D
-        If Valor_Dif = "-" Then
-            Dim Configuracoes As New Classe_Configuracoes_Fidelidade
-            Configuracoes.Pesquisar(NameOf(Configuracoes.Validade_Pontos))
-            Dim Ordem = Linha.Ordem
-            Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
-                Dim Lancamentos = Contexto.Set(Of Fidelidade_Pontos)().AsNoTracking().Where(Function(L) L.Ordem_Cli_For = Cli_For AndAlso L.Ordem <> Ordem).ToList()
-                Saldo_Cliente = Saldo(Lancamentos, Configuracoes.Validade_Pontos, Date.Today)
-            End Using
-        End If
+        Dim Saldo_Atual = If(Valor_Dif = "-", Saldo_Cliente(Cli_For, Linha.Ordem), 0D)
 
-        Linha.Pontos = Pontos_Lancamento(Valor_Dif, Valor, Saldo_Cliente)
+        Linha.Pontos = Pontos_Lancamento(Valor_Dif, Valor, Saldo_Atual)
         Linha.Ordem_Filial = Filial
         Linha.Ordem_Cli_For = Cli_For
         Linha.Descricao = Descricao

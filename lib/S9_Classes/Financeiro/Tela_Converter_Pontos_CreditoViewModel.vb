@@ -156,14 +156,6 @@ Namespace ViewModel.Tela_Converter_Pontos_Credito
             If Ordem_Cli_For = 0 Then Throw New Campo_Obrigatorio_Branco("Cliente", "Informe o cliente.")
         End Sub
 
-        ''' <summary>The customer's points balance on this day, with the validity of the loyalty settings.</summary>
-        Private Function Saldo_Cliente(Validade_Pontos As Decimal) As Decimal
-            Dim Cli_For = Ordem_Cli_For
-            Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
-                Return Classe_Financeiro_Pontos_Lancamento.Saldo(Contexto.Set(Of Fidelidade_Pontos)().AsNoTracking().Where(Function(L) L.Ordem_Cli_For = Cli_For).ToList(), Validade_Pontos, Date.Today)
-            End Using
-        End Function
-
         Private Function Configuracoes() As Classe_Configuracoes_Fidelidade
             Dim Lidas As New Classe_Configuracoes_Fidelidade
             Lidas.Pesquisar(NameOf(Lidas.Validade_Pontos) & "," & NameOf(Lidas.Pontos_Para_Um_Real))
@@ -173,7 +165,7 @@ Namespace ViewModel.Tela_Converter_Pontos_Credito
         ''' <summary>The customer's points balance becomes the points to convert.</summary>
         Public Sub Verificar()
             Validar()
-            Entidade.Pontos_Converter_Credito = Saldo_Cliente(Configuracoes().Validade_Pontos)
+            Entidade.Pontos_Converter_Credito = Classe_Financeiro_Pontos_Lancamento.Saldo_Cliente(Ordem_Cli_For, Configuracoes:=Configuracoes())
             RaiseEvent Verificou()
         End Sub
 
@@ -197,7 +189,7 @@ Namespace ViewModel.Tela_Converter_Pontos_Credito
             Validar()
             Dim Lidas = Configuracoes()
             Dim Pontos = Entidade.Pontos_Converter_Credito
-            Dim Valor = Valor_Credito(Pontos, Saldo_Cliente(Lidas.Validade_Pontos), Lidas.Pontos_Para_Um_Real)
+            Dim Valor = Valor_Credito(Pontos, Classe_Financeiro_Pontos_Lancamento.Saldo_Cliente(Ordem_Cli_For, Configuracoes:=Lidas), Lidas.Pontos_Para_Um_Real)
             Dim Descricao = "Conversão de " & Pontos.ToString("N3") & " pontos de fidelidade em crédito"
 
             Dim Credito As New Classe_Financeiro_Credito_Lancamento

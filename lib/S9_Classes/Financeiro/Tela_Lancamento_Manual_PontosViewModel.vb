@@ -62,12 +62,7 @@ Namespace ViewModel.Tela_Lancamento_Manual_Pontos
                 Exit Sub
             End If
             Try
-                Dim Configuracoes As New Classe_Configuracoes_Fidelidade
-                Configuracoes.Pesquisar(NameOf(Configuracoes.Validade_Pontos))
-                Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
-                    Saldo_Cliente = Classe_Financeiro_Pontos_Lancamento.Saldo(Contexto.Set(Of Fidelidade_Pontos)().AsNoTracking().Where(Function(L) L.Ordem_Cli_For = Cli_For).ToList(),
-                                                                             Configuracoes.Validade_Pontos, Date.Today)
-                End Using
+                Saldo_Cliente = Classe_Financeiro_Pontos_Lancamento.Saldo_Cliente(Cli_For)
             Catch ex As Exception
                 RaiseEvent Ocorreu_Erro(ex)
             End Try
