@@ -32,10 +32,10 @@ Public Class Classe_Configuracoes_Email_Layout
             OrderByDescending(Function(L) L.Configuracao_Padrao).FirstOrDefault()
     End Function
 
-    ''' <summary>The layouts of the kind of e-mail, by name (for a sending screen's list).</summary>
-    Public Shared Function Layouts_Do_Tipo(Contexto As S9DbContext, Tipo As Object) As List(Of Configuracoes_Email_Layout)
-        Dim Codigo = Codigo_Tipo(Tipo)
-        Return Contexto.Set(Of Configuracoes_Email_Layout)().AsNoTracking().Where(Function(L) L.Codigo_Configuracao = Codigo).OrderBy(Function(L) L.Nome_Configuracao).ToList()
+    ''' <summary>The layouts of the kinds of e-mail given, by name (for a sending screen's list).</summary>
+    Public Shared Function Layouts_Do_Tipo(Contexto As S9DbContext, ParamArray Tipos As Object()) As List(Of Configuracoes_Email_Layout)
+        Dim Codigos = Tipos.Select(Function(T) Codigo_Tipo(T)).ToList()
+        Return Contexto.Set(Of Configuracoes_Email_Layout)().AsNoTracking().Where(Function(L) Codigos.Contains(L.Codigo_Configuracao)).OrderBy(Function(L) L.Nome_Configuracao).ToList()
     End Function
 
     ''' <summary>The text of an e-mail: the layout's header, the body and the layout's footer (the body alone without a layout).</summary>

@@ -93,8 +93,7 @@ Public Class Classe_Cobranca_Manutencao_Passo_Email
     ''' are configured.
     ''' </summary>
     Public Shared Function Layouts_Cobranca(Contexto As S9DbContext) As List(Of Configuracoes_Email_Layout)
-        Dim Codigos = {Enumerador.Tipo_Tela_Email.Envio_Cobranca, Enumerador.Tipo_Tela_Email.Cobranca}.Select(Function(T) Classe_Configuracoes_Email_Layout.Codigo_Tipo(T)).ToList()
-        Return Contexto.Set(Of Configuracoes_Email_Layout)().AsNoTracking().Where(Function(L) Codigos.Contains(L.Codigo_Configuracao)).OrderBy(Function(L) L.Nome_Configuracao).ToList()
+        Return Classe_Configuracoes_Email_Layout.Layouts_Do_Tipo(Contexto, Enumerador.Tipo_Tela_Email.Envio_Cobranca, Enumerador.Tipo_Tela_Email.Cobranca)
     End Function
 
     ''' <summary>The customer's e-mail (the first of his contacts that has one).</summary>

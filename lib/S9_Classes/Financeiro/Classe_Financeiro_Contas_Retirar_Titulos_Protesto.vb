@@ -142,8 +142,7 @@ Public Class Classe_Financeiro_Contas_Retirar_Titulos_Protesto
         Using Contexto = Conectar()
             Lista_Contas_Retirar_Protesto = New ObservableCollection(Of View_Financeiro_Contas_Busca)(
                 Contexto.Set(Of View_Financeiro_Contas_Busca)().AsNoTracking().Where(Function(C) Ordens.Contains(C.Ordem)).OrderBy(Function(C) C.Data_Vencimento).ToList())
-            Dim Codigo_Layout = Classe_Configuracoes_Email_Layout.Codigo_Tipo(Tipo_Tela_Email.Financeiro)
-            Lista_Layouts_Email = Contexto.Set(Of Configuracoes_Email_Layout)().AsNoTracking().Where(Function(L) L.Codigo_Configuracao = Codigo_Layout).OrderBy(Function(L) L.Nome_Configuracao).ToList()
+            Lista_Layouts_Email = Classe_Configuracoes_Email_Layout.Layouts_Do_Tipo(Contexto, Tipo_Tela_Email.Financeiro)
             Lista_Configuracoes_Email = Classe_Configuracoes_Email.Configuracoes_Por_Nome(Contexto)
             Envia_Propriedade_Alterada("Lista_Layouts_Email")
             Envia_Propriedade_Alterada("Lista_Configuracoes_Email")
