@@ -98,8 +98,7 @@ Public Class Classe_Estoque_Analitico_Relatorio
             Dim Produtos = Contexto.Set(Of Prod_Serv)().AsNoTracking().Where(Function(P) Ordens.Contains(P.Ordem)).ToList()
             Dim Trocar = Utilizar_Outro_Tipo_Codigo_Produto, Por_Codigo = Ordem = "Código"
             Dim Nomes = Produtos.ToDictionary(Function(P) CType(P.Ordem, Integer?),
-                                              Function(P) If(Trocar AndAlso Not String.IsNullOrWhiteSpace(Classe_Inventario_Relatorio.Codigo_Fornecedor(P, Tipo_Codigo_Trocar)),
-                                                             Classe_Inventario_Relatorio.Codigo_Fornecedor(P, Tipo_Codigo_Trocar), P.Codigo) & " - " & P.Nome)
+                                              Function(P) If(Trocar, Classe_Inventario_Relatorio.Codigo_Fornecedor_Ou_Proprio(P, Tipo_Codigo_Trocar), P.Codigo) & " - " & P.Nome)
             Dim Chaves = Produtos.ToDictionary(Function(P) CType(P.Ordem, Integer?), Function(P) If(Por_Codigo, P.Codigo, P.Nome))
             Lista = New List(Of Linha_Estoque_Mes)
             For Each Do_Produto In Somas.GroupBy(Function(S) S.Ordem_Prod_Serv).OrderBy(Function(G) If(Chaves.ContainsKey(G.Key), Chaves(G.Key), ""))

@@ -157,10 +157,7 @@ Public Class Classe_Estoque_Vendas_Relatorio
     Private Sub Adicionar_Linha(Tabela As DataTable, Produto As Prod_Serv, Ordem_Cor As Integer, Cor As String, Tipo As String,
                                 Quantidades As ILookup(Of Tuple(Of Integer, Integer, Integer), Decimal))
         Dim Linha = Tabela.NewRow()
-        Dim Codigo = Produto.Codigo
-        If Utilizar_Outro_Tipo_Codigo_Produto AndAlso Not String.IsNullOrWhiteSpace(Classe_Inventario_Relatorio.Codigo_Fornecedor(Produto, Tipo_Codigo_Trocar)) Then
-            Codigo = Classe_Inventario_Relatorio.Codigo_Fornecedor(Produto, Tipo_Codigo_Trocar)
-        End If
+        Dim Codigo = If(Utilizar_Outro_Tipo_Codigo_Produto, Classe_Inventario_Relatorio.Codigo_Fornecedor_Ou_Proprio(Produto, Tipo_Codigo_Trocar), Produto.Codigo)
         Linha("Codigo") = Codigo
         Linha("Produto") = Codigo & " - " & Produto.Nome
         Linha("Cor") = Cor

@@ -183,6 +183,17 @@ Public Class Classe_Inventario_Relatorio
         Return {P.Cod_Fornec1, P.Cod_Fornec2, P.Cod_Fornec3, P.Cod_Fornec4, P.Cod_Fornec5, P.Cod_Fornec6}(Math.Min(Math.Max(Tipo, 1), 6) - 1)
     End Function
 
+    ''' <summary>The supplier code Tipo (1 to 6) of the product when it has one, else its own code.</summary>
+    Public Shared Function Codigo_Fornecedor_Ou_Proprio(P As Prod_Serv, Tipo As Integer) As String
+        Dim Do_Fornecedor = Codigo_Fornecedor(P, Tipo)
+        Return If(String.IsNullOrWhiteSpace(Do_Fornecedor), P.Codigo, Do_Fornecedor)
+    End Function
+
+    ''' <summary>The supplier code Tipo (1 to 6) of the products, by their own code (of the first product of a code).</summary>
+    Public Shared Function Codigos_Fornecedor(Produtos As IEnumerable(Of Prod_Serv), Tipo As Integer) As Dictionary(Of String, String)
+        Return Produtos.GroupBy(Function(P) P.Codigo).ToDictionary(Function(G) G.Key, Function(G) Codigo_Fornecedor(G.First(), Tipo))
+    End Function
+
     ''' <summary>
     ''' What the reports' "Trocar"/"Apresentar" choice prints for a product code: with Trocar, the supplier code Tipo (1 to 6)
     ''' of the product of that code among Codigos (read from Produtos), its own code when it has none; else the code itself.
@@ -190,8 +201,7 @@ Public Class Classe_Inventario_Relatorio
     Public Shared Function Trocador(Produtos As IQueryable(Of Prod_Serv), Codigos As IEnumerable(Of String), Trocar As Boolean, Tipo As Integer) As Func(Of String, String)
         If Not Trocar Then Return Function(Codigo) Codigo
         Dim Lista = Codigos.Where(Function(C) C IsNot Nothing).Distinct().ToList()
-        Dim Trocados = Produtos.Where(Function(P) Lista.Contains(P.Codigo)).ToList().
-            GroupBy(Function(P) P.Codigo).ToDictionary(Function(G) G.Key, Function(G) Codigo_Fornecedor(G.First(), Tipo))
+        Dim Trocados = Codigos_Fornecedor(Produtos.Where(Function(P) Lista.Contains(P.Codigo)).ToList(), Tipo)
         Return Function(Codigo) If(Codigo IsNot Nothing AndAlso Trocados.ContainsKey(Codigo) AndAlso Not String.IsNullOrWhiteSpace(Trocados(Codigo)), Trocados(Codigo), Codigo)
     End Function
 

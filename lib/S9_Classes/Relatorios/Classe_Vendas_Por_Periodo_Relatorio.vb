@@ -161,8 +161,7 @@ Public Class Classe_Vendas_Por_Periodo_Relatorio
             Dim Codigos As Dictionary(Of String, String) = Nothing
             If Utilizar_Outro_Tipo_Codigo_Produto Then
                 Dim Ordens = Lidos.Select(Function(I) I.Ordem_Prod_Serv).Distinct().ToList()
-                Codigos = Contexto.Set(Of Prod_Serv)().AsNoTracking().Where(Function(P) Ordens.Contains(P.Ordem)).ToList().
-                    GroupBy(Function(P) P.Codigo).ToDictionary(Function(G) G.Key, Function(G) Classe_Inventario_Relatorio.Codigo_Fornecedor(G.First(), Tipo_Codigo_Trocar))
+                Codigos = Classe_Inventario_Relatorio.Codigos_Fornecedor(Contexto.Set(Of Prod_Serv)().AsNoTracking().Where(Function(P) Ordens.Contains(P.Ordem)).ToList(), Tipo_Codigo_Trocar)
             End If
             Lista = Totalizar(Vendas.Where(Function(M) Itens.Any(Function(I) I.Ordem_Movimento = M.Ordem)).ToList(), Lidos, Codigos)
         End Using
