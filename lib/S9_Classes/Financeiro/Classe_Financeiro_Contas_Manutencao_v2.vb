@@ -244,14 +244,14 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
         Return Conta_Credito(Formas, Formas.Credito_Troca, Formas.Ordem_Plano_Contas3_Troca, Ordem_Cli_For, Ordem_Filial, Data, Descricao)
     End Function
 
-    ''' <summary>An open credit account of Valor: payable to the customer of a receipt, receivable from the supplier of a payment.</summary>
+    ''' <summary>
+    ''' An open credit account of Valor (Classe_Financeiro_Credito_Lancamento.Conta_Credito): payable to the customer of a
+    ''' receipt, receivable from the supplier of a payment.
+    ''' </summary>
     Private Shared Function Conta_Credito(Formas As Classe_Formas_Recebimento_Pagamento_v2, Valor As Decimal, Ordem_Plano_Contas3 As Integer, Ordem_Cli_For As Integer,
                                           Ordem_Filial As Integer, Data As Date, Descricao As String) As Financeiro_Contas
-        Return New Financeiro_Contas With {
-            .Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(If(Formas.Tipo_Recebimento_Pagamento = Pagar_Receber.Pagar, Pagar_Receber.Receber, Pagar_Receber.Pagar)),
-            .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto),
-            .Tela_Origem = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_De_Origem.Financeiro_Credito_Cliente), .Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Ordem_Cli_For,
-            .Ordem_Plano_Contas3 = Ordem_Plano_Contas3, .Data_Emissao = Data, .Data_Vencimento = Data, .Descricao = Descricao, .Valor_Base = Valor, .Valor_Total = Valor}
+        Return Classe_Financeiro_Credito_Lancamento.Conta_Credito(If(Formas.Tipo_Recebimento_Pagamento = Pagar_Receber.Pagar, Pagar_Receber.Receber, Pagar_Receber.Pagar),
+                                                                  Valor, Ordem_Plano_Contas3, Ordem_Cli_For, Ordem_Filial, Data, Descricao)
     End Function
 
     ''' <summary>

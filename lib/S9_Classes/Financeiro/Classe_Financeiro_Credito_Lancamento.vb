@@ -90,6 +90,21 @@ Public Class Classe_Financeiro_Credito_Lancamento
     End Function
 
     ''' <summary>
+    ''' An open credit account of Valor of Ordem_Cli_For at the branch Ordem_Filial, under the plan of accounts given, issued
+    ''' and due on Data: payable (Tipo Pagar: the customer's credit with the company) or receivable (Receber: the
+    ''' company's credit with the supplier).
+    ''' </summary>
+    Public Shared Function Conta_Credito(Tipo As Pagar_Receber, Valor As Decimal, Ordem_Plano_Contas3 As Integer, Ordem_Cli_For As Integer,
+                                         Ordem_Filial As Integer, Data As Date, Descricao As String) As Financeiro_Contas
+        Return New Financeiro_Contas With {
+            .Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipo),
+            .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto),
+            .Tela_Origem = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_De_Origem.Financeiro_Credito_Cliente),
+            .Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Ordem_Cli_For, .Ordem_Plano_Contas3 = Ordem_Plano_Contas3,
+            .Data_Emissao = Data, .Data_Vencimento = Data, .Descricao = Descricao, .Valor_Base = Valor, .Valor_Total = Valor}
+    End Function
+
+    ''' <summary>
     ''' Takes Valor from the open credit accounts given, oldest first: each is paid as far as the value goes and
     ''' settled when paid in full. Raises Campo_Incorreto (Valor) when the credit open is less than the value.
     ''' Returns the first account touched.
@@ -139,13 +154,7 @@ Public Class Classe_Financeiro_Credito_Lancamento
 
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
             If Acao_Valor_Movimentado = Credito_Fornecedor_Acao_Valor_Movimentado.Pagamento_Cliente_Para_Empresa Then
-                Dim Conta As New Financeiro_Contas With {
-                    .Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Pagar),
-                    .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto),
-                    .Tela_Origem = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_De_Origem.Financeiro_Credito_Cliente),
-                    .Ordem_Filial = Filial, .Ordem_Cli_For = Cli_For, .Ordem_Plano_Contas3 = Plano,
-                    .Data_Emissao = Data, .Data_Vencimento = Data, .Descricao = Linha.Descricao,
-                    .Valor_Base = Linha.Valor, .Valor_Total = Linha.Valor}
+                Dim Conta = Conta_Credito(Pagar_Receber.Pagar, Linha.Valor, Plano, Cli_For, Filial, Data, Linha.Descricao)
                 Contexto.Set(Of Financeiro_Contas)().Add(Conta)
                 Contexto.SaveChanges()
                 Linha.Ordem_Financeiro_Contas = Conta.Ordem

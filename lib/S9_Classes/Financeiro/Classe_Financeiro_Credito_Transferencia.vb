@@ -87,13 +87,7 @@ Public Class Classe_Financeiro_Credito_Transferencia
                     Dim Plano = Abertas.First().Ordem_Plano_Contas3
                     Dim Primeira = Classe_Financeiro_Credito_Lancamento.Retirar_Credito(Abertas, Valor, Data)
 
-                    Dim Conta As New Financeiro_Contas With {
-                        .Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Pagar),
-                        .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto),
-                        .Tela_Origem = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_De_Origem.Financeiro_Credito_Cliente),
-                        .Ordem_Filial = Filial_Para, .Ordem_Cli_For = Cli_For_Para, .Ordem_Plano_Contas3 = Plano,
-                        .Data_Emissao = Data, .Data_Vencimento = Data, .Descricao = "Crédito transferido de " & Nome_De,
-                        .Valor_Base = Valor, .Valor_Total = Valor}
+                    Dim Conta = Classe_Financeiro_Credito_Lancamento.Conta_Credito(Pagar_Receber.Pagar, Valor, Plano, Cli_For_Para, Filial_Para, Data, "Crédito transferido de " & Nome_De)
                     Contexto.Set(Of Financeiro_Contas)().Add(Conta)
                     Contexto.SaveChanges()
 
