@@ -107,13 +107,7 @@ Public Class Classe_Financeiro_Conta_Bancaria_Identificacao_V2
         Dim Abertas = Contas.Where(Function(C) C.Situacao = Aberto).OrderBy(Function(C) If(C.Data_Vencimento, Date.MaxValue)).ThenBy(Function(C) C.Ordem).ToList()
         For Each Lancamento In Lancamentos.OrderBy(Function(L) If(L.Data_Emissao, Date.MaxValue)).ThenBy(Function(L) L.Ordem)
             Lancamento.Ordem_Cli_For = Ordem_Cli_For
-            Dim Resta = Lancamento.Valor
-            For Each Conta In Abertas
-                If Resta <= 0 Then Exit For
-                Dim Parte = Math.Min(Resta, Conta.Valor_Total - Conta.Valor_Pago)
-                If Parte <= 0 Then Continue For
-                Conta.Valor_Pago += Parte
-                Resta -= Parte
+            For Each Conta In Classe_Financeiro_Credito_Lancamento.Repartir_Valor(Abertas, Lancamento.Valor).Select(Function(P) P.Conta)
                 Conta.Ordem_Lancamento_Bancario = Lancamento.Ordem
                 Conta.Ordem_Conta_Bancaria = Lancamento.Ordem_Conta_Bancaria
                 If Conta.Valor_Pago >= Conta.Valor_Total Then

@@ -200,7 +200,7 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
 
     ''' <summary>
     ''' The credit the settlement used (Linha.Credito_Valor) taken off the open credit of Ordem_Cli_For as a credit given back
-    ''' takes it (Classe_Financeiro_Credito_Lancamento.Retirar_Credito on the open credit accounts, which raises
+    ''' takes it (Classe_Financeiro_Credito_Lancamento.Retirar_Credito_Partes on the open credit accounts, which raises
     ''' Campo_Incorreto when the credit open is less): the customer's credit with the company, or in a payment the
     ''' company's credit with the supplier (Formas.Tipo_Credito). One credit entry of the part taken from each account,
     ''' none when no credit was used.
@@ -211,11 +211,9 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
         Dim Valor = Formas.Linha.Credito_Valor
         If Valor <= 0 Then Return New List(Of View_Financeiro_Credito)
         Dim Abertas = Classe_Financeiro_Credito_Lancamento.Contas_Credito_Abertas(Contas, Entradas, Ordem_Cli_For, Formas.Tipo_Credito)
-        Dim Antes = Abertas.Select(Function(C) C.Valor_Pago).ToList()
-        Classe_Financeiro_Credito_Lancamento.Retirar_Credito(Abertas, Valor, Data)
-        Return Abertas.Select(Function(C, I) New View_Financeiro_Credito With {
-            .Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Ordem_Cli_For, .Ordem_Financeiro_Contas = C.Ordem, .Data = Data, .Valor = C.Valor_Pago - Antes(I),
-            .Descricao = Descricao, .Acao = CInt(Credito_Fornecedor_Acao_Valor_Movimentado.Retirada_Empresa_Para_Cliente).ToString()}).Where(Function(E) E.Valor <> 0).ToList()
+        Return Classe_Financeiro_Credito_Lancamento.Retirar_Credito_Partes(Abertas, Valor, Data).Select(Function(P) New View_Financeiro_Credito With {
+            .Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Ordem_Cli_For, .Ordem_Financeiro_Contas = P.Conta.Ordem, .Data = Data, .Valor = P.Parte,
+            .Descricao = Descricao, .Acao = CInt(Credito_Fornecedor_Acao_Valor_Movimentado.Retirada_Empresa_Para_Cliente).ToString()}).ToList()
     End Function
 
     ''' <summary>

@@ -105,28 +105,44 @@ Public Class Classe_Financeiro_Credito_Lancamento
     End Function
 
     ''' <summary>
-    ''' Takes Valor from the open credit accounts given, oldest first: each is paid as far as the value goes and
-    ''' settled when paid in full. Raises Campo_Incorreto (Valor) when the credit open is less than the value.
-    ''' Returns the first account touched.
+    ''' Pays Valor into the accounts given, in their order: each takes into its Valor_Pago as much of what is left as it
+    ''' has open (Valor_Total - Valor_Pago), until nothing is left. Returns each account paid with the part it took.
     ''' </summary>
-    Public Shared Function Retirar_Credito(Abertas As IList(Of Financeiro_Contas), Valor As Decimal, Data As Date) As Financeiro_Contas
-        Dim Saldo = Abertas.Sum(Function(C) C.Valor_Total - C.Valor_Pago)
-        If Valor > Saldo Then Throw New Campo_Incorreto("Valor", "O crédito em aberto (" & Saldo.ToString("N2") & ") é menor que o valor a retirar.")
+    Public Shared Function Repartir_Valor(Contas As IEnumerable(Of Financeiro_Contas), Valor As Decimal) As List(Of (Conta As Financeiro_Contas, Parte As Decimal))
+        Dim Partes As New List(Of (Conta As Financeiro_Contas, Parte As Decimal))
         Dim Resta = Valor
-        Dim Primeira As Financeiro_Contas = Nothing
-        For Each Conta In Abertas
+        For Each Conta In Contas
             If Resta <= 0 Then Exit For
             Dim Parte = Math.Min(Resta, Conta.Valor_Total - Conta.Valor_Pago)
             If Parte <= 0 Then Continue For
             Conta.Valor_Pago += Parte
             Resta -= Parte
+            Partes.Add((Conta, Parte))
+        Next
+        Return Partes
+    End Function
+
+    ''' <summary>
+    ''' Takes Valor from the open credit accounts given, oldest first (Repartir_Valor): each is paid as far as the value
+    ''' goes and settled when paid in full. Raises Campo_Incorreto (Valor) when the credit open is less than the value.
+    ''' Returns each account touched with the part taken from it.
+    ''' </summary>
+    Public Shared Function Retirar_Credito_Partes(Abertas As IList(Of Financeiro_Contas), Valor As Decimal, Data As Date) As List(Of (Conta As Financeiro_Contas, Parte As Decimal))
+        Dim Saldo = Abertas.Sum(Function(C) C.Valor_Total - C.Valor_Pago)
+        If Valor > Saldo Then Throw New Campo_Incorreto("Valor", "O crédito em aberto (" & Saldo.ToString("N2") & ") é menor que o valor a retirar.")
+        Dim Partes = Repartir_Valor(Abertas, Valor)
+        For Each Conta In Partes.Select(Function(P) P.Conta)
             If Conta.Valor_Pago >= Conta.Valor_Total Then
                 Conta.Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Efetivada)
                 Conta.Data_Pagamento = Data
             End If
-            If Primeira Is Nothing Then Primeira = Conta
         Next
-        Return Primeira
+        Return Partes
+    End Function
+
+    ''' <summary>Takes Valor from the open credit accounts given (Retirar_Credito_Partes); returns the first account touched.</summary>
+    Public Shared Function Retirar_Credito(Abertas As IList(Of Financeiro_Contas), Valor As Decimal, Data As Date) As Financeiro_Contas
+        Return Retirar_Credito_Partes(Abertas, Valor, Data).Select(Function(P) P.Conta).FirstOrDefault()
     End Function
 
     ''' <summary>
