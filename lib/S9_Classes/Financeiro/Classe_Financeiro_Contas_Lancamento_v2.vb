@@ -328,13 +328,7 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
             If Baixadas_Desde(Geradas) Then
                 Throw New Campo_Incorreto("Situação", "Contas geradas neste recebimento já foram baixadas; desfaça-as antes.")
             End If
-            Dim Creditos = Contexto.Set(Of View_Financeiro_Credito)()
-            Dim Cadernos = Contexto.Set(Of View_Financeiro_Contas_Busca_Conta_Caderno)()
-            Dim Bancarios = Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)()
-            Creditos.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).Load()
-            Cadernos.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).Load()
-            Bancarios.Where(Function(B) B.Ordem_Formas_Recebimento_Pagamento_Origem = Registro OrElse B.Ordem_Formas_Recebimento_Pagamento = Registro).Load()
-            Classe_Formas_Recebimento_Pagamento_v2.Desfazer_Lancamentos(Registro, Contas, Creditos.Local, Cadernos.Local, Bancarios.Local)
+            Classe_Formas_Recebimento_Pagamento_v2.Desfazer_Lancamentos(Contexto, Registro, True)
             Contas.RemoveRange(Geradas)
             For Each Conta In Contas.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento = Registro).ToList()
                 Conta.Valor_Pago -= Conta.Valor_Total_Cobrado

@@ -653,14 +653,15 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     ''' cheques, card slips and installments. A movement's settlement carries the movement in Linha.Ordem_Movimento;
     ''' its forms then become the movement's open accounts (Gerar_Contas_Movimento), the chart of accounts the
     ''' movement's operation holds (else the one chosen, Detalhe_Plano_Contas3) theirs, and what it takes and gives
-    ''' besides its forms is written with it (Gravar_Lancamentos: credit, the exchange's credit, tab and bank amounts);
-    ''' not while Gerar_Contas is off (a movement whose financial part is not effected, such as a quote). All in one
-    ''' transaction.
+    ''' besides its forms is written with it (Gravar_Lancamentos: credit, the exchange's credit, tab and bank amounts;
+    ''' what an earlier writing of it wrote reversed first by Desfazer_Lancamentos); not while Gerar_Contas is off (a
+    ''' movement whose financial part is not effected, such as a quote). All in one transaction.
     ''' </summary>
     Public Sub Gravar_Linha(Optional Gerar_Contas As Boolean = True)
         Confirmar_Recebimento(False)
         Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             Using Transacao = Contexto.Database.BeginTransaction()
+                Dim Existia = _Linha.Ordem <> 0
                 If _Linha.Ordem = 0 Then
                     Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Add(_Linha)
                 Else
@@ -690,6 +691,10 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
                     Contas.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).Load()
                     Gerar_Contas_Movimento(Me, Movimento_Linha, If(Plano <> 0, Plano, CInt(Val(If(Detalhe_Plano_Contas3.Valor_Salvar, 0)))), Contas.Local, Sub() Contexto.SaveChanges())
                     Contexto.SaveChanges()
+                    If Existia Then
+                        Desfazer_Lancamentos(Contexto, Registro, False)
+                        Contexto.SaveChanges()
+                    End If
                     Gravar_Lancamentos(Contexto, If(_Linha.Ordem_Cli_For <> 0, _Linha.Ordem_Cli_For, Movimento_Linha.Ordem_Cli_For), Movimento_Linha.Ordem_Filial, If(_Linha.Data, Date.Today),
                                        If(Descricao_Contas, "Movimento " & Movimento_Linha.Sequencia))
                     Ordem_Financeiro = Movimento_Linha.Ordem_Financeiro
@@ -706,8 +711,8 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     ''' customer/supplier Ordem_Cli_For of the branch Ordem_Filial on Data: the credit it used taken off the open credit
     ''' (Retirar_Credito_Usado, one entry per credit account touched), the change kept as credit and the exchange's credit
     ''' as credit accounts with their entries (Troco_Em_Credito, Credito_Da_Troca), the tab-account and bank-account amounts
-    ''' as entries (Lancamento_Conta_Caderno, Lancamento_Bancario). What an earlier writing of it wrote is reversed first
-    ''' (Desfazer_Lancamentos; the credit accounts it made go with its open accounts).
+    ''' as entries (Lancamento_Conta_Caderno, Lancamento_Bancario). What an earlier writing of it wrote is reversed by the
+    ''' caller before (Desfazer_Lancamentos; the credit accounts it made go with its open accounts).
     ''' </summary>
     Public Sub Gravar_Lancamentos(Contexto As S9DbContext, Ordem_Cli_For As Integer, Ordem_Filial As Integer, Data As Date, Descricao As String)
         Dim Registro = _Linha.Ordem
@@ -715,11 +720,6 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
         Dim Creditos = Contexto.Set(Of View_Financeiro_Credito)()
         Dim Cadernos = Contexto.Set(Of View_Financeiro_Contas_Busca_Conta_Caderno)()
         Dim Bancarios = Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)()
-        Creditos.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).Load()
-        Cadernos.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).Load()
-        Bancarios.Where(Function(B) B.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).Load()
-        Desfazer_Lancamentos(Registro, Contas, Creditos.Local, Cadernos.Local, Bancarios.Local)
-        Contexto.SaveChanges()
 
         Dim Usados = Classe_Financeiro_Contas_Manutencao_v2.Retirar_Credito_Usado(Me, Contas, Creditos, Ordem_Cli_For, Ordem_Filial, Data, Descricao)
         Dim Contas_Credito = {Classe_Financeiro_Contas_Manutencao_v2.Troco_Em_Credito(Me, Ordem_Cli_For, Ordem_Filial, Data, Descricao),
@@ -749,6 +749,24 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
             Creditos.Add(Entrada)
         Next
         Contexto.SaveChanges()
+    End Sub
+
+    ''' <summary>
+    ''' Reads in Contexto what the settlement Registro wrote besides its forms (its credit, tab-account and bank entries;
+    ''' with Tomados also the unidentified bank entries it took in) and reverses it there (Desfazer_Lancamentos), unsaved.
+    ''' </summary>
+    Public Shared Sub Desfazer_Lancamentos(Contexto As S9DbContext, Registro As Integer, Tomados As Boolean)
+        Dim Creditos = Contexto.Set(Of View_Financeiro_Credito)()
+        Dim Cadernos = Contexto.Set(Of View_Financeiro_Contas_Busca_Conta_Caderno)()
+        Dim Bancarios = Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)()
+        Creditos.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).Load()
+        Cadernos.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).Load()
+        If Tomados Then
+            Bancarios.Where(Function(B) B.Ordem_Formas_Recebimento_Pagamento_Origem = Registro OrElse B.Ordem_Formas_Recebimento_Pagamento = Registro).Load()
+        Else
+            Bancarios.Where(Function(B) B.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).Load()
+        End If
+        Desfazer_Lancamentos(Registro, Contexto.Set(Of Financeiro_Contas)(), Creditos.Local, Cadernos.Local, Bancarios.Local)
     End Sub
 
     ''' <summary>
