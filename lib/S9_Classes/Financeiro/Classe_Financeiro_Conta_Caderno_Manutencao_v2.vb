@@ -268,16 +268,7 @@ Public Class Classe_Financeiro_Conta_Caderno_Manutencao_v2
                     If Bancario IsNot Nothing Then Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)().Add(Bancario)
                     Contexto.SaveChanges()
                     If Bancario IsNot Nothing Then Bancario.Ordem_Formas_Recebimento_Pagamento_Origem = Registro.Ordem
-                    Dim Formas_Contas = Formas.Controlador_Cheques.Lista_Formas_Contas.Concat(Formas.Controlador_Cartoes.Lista_Formas_Contas).
-                                        Concat(Formas.Controlador_Parcelamento.Lista_Formas_Contas).ToList()
-                    For Each Forma In Formas_Contas
-                        Forma.Ordem_Formas_Recebimento_Pagamento = Registro.Ordem
-                        If Forma.Ordem_Cli_For = 0 Then Forma.Ordem_Cli_For = Registro.Ordem_Cli_For
-                        Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)().Add(Forma)
-                        Contexto.Set(Of Financeiro_Contas)().Add(Formas.Conta_Da_Forma(Forma, Classe_Financeiro_Contas_Filtros_v2.Codigo(Formas.Tipo_Recebimento_Pagamento),
-                                                                                     Primeiro.Descricao, Forma.Ordem_Cli_For, Primeiro.Ordem_Filial, Plano,
-                                                                                     Primeiro.Ordem_Vendedor1, Primeiro.Ordem_Vendedor2, Data, Tela_Origem))
-                    Next
+                    Formas.Adicionar_Formas_Contas(Contexto, Primeiro.Descricao, Primeiro.Ordem_Filial, Plano, Primeiro.Ordem_Vendedor1, Primeiro.Ordem_Vendedor2, Data, Tela_Origem)
                     Contexto.SaveChanges()
                 End Using
                 Return True

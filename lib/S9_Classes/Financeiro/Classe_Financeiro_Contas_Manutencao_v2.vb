@@ -151,16 +151,9 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
                 Next
                 Repassar_Cheques_E_Lancamentos(Formas, Contas, Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)(), Registro.Ordem, Primeira.Ordem_Cli_For, Data)
 
-                Dim Formas_Contas = Formas.Controlador_Cheques.Lista_Formas_Contas.Concat(Formas.Controlador_Cartoes.Lista_Formas_Contas).
-                                    Concat(Formas.Controlador_Parcelamento.Lista_Formas_Contas).ToList()
-                For Each Forma In Formas_Contas
-                    Forma.Ordem_Formas_Recebimento_Pagamento = Registro.Ordem
-                    If Forma.Ordem_Cli_For = 0 Then Forma.Ordem_Cli_For = Registro.Ordem_Cli_For
-                    Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)().Add(Forma)
-                    Dim Conta = Formas.Conta_Da_Forma(Forma, Classe_Financeiro_Contas_Filtros_v2.Codigo(Formas.Tipo_Recebimento_Pagamento), Primeira.Descricao, Forma.Ordem_Cli_For, Primeira.Ordem_Filial,
-                                                      Primeira.Ordem_Plano_Contas3, Primeira.Ordem_Vendedor1, Primeira.Ordem_Vendedor2, Data, Tela_Origem)
+                For Each Conta In Formas.Adicionar_Formas_Contas(Contexto, Primeira.Descricao, Primeira.Ordem_Filial, Primeira.Ordem_Plano_Contas3,
+                                                                 Primeira.Ordem_Vendedor1, Primeira.Ordem_Vendedor2, Data, Tela_Origem)
                     Conta.Ordem_Financeiro_Relacao = Primeira.Ordem
-                    Contas.Add(Conta)
                 Next
                 Dim Conta_Paga = Formas.Controlador_Conta_Paga_Cartao.Gerar_Conta(Primeira.Ordem_Filial, Registro.Ordem_Caixa, Data, Tela_Origem)
                 If Conta_Paga IsNot Nothing Then

@@ -104,7 +104,7 @@ Public Class Classe_Financeiro_Vale_Funcionario
             Dim Conta = Conta_Do_Vale(Linha, Formas.Linha, Cli_For, Filial, Plano)
             Contexto.Set(Of Financeiro_Contas)().Add(Conta)
             Dim Data = If(Formas.Linha.Data, Date.Today)
-            For Each Forma In Formas.Controlador_Cheques.Lista_Formas_Contas.Concat(Formas.Controlador_Cartoes.Lista_Formas_Contas).Concat(Formas.Controlador_Parcelamento.Lista_Formas_Contas)
+            For Each Forma In Formas.Formas_Contas
                 Contexto.Set(Of Financeiro_Contas)().Add(Formas.Conta_Da_Forma(Forma, Conta.Pagar_Receber, Linha.Descricao, If(Forma.Ordem_Cli_For <> 0, Forma.Ordem_Cli_For, Cli_For),
                                                                              Filial, Plano, 0, 0, Data, Tela_De_Origem.Lancamento_Baixa_Vales_Funcionario))
             Next

@@ -39,6 +39,12 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     Public ReadOnly Property Controlador_Cheques As Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2
     Public ReadOnly Property Controlador_Cartoes As Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2
     Public ReadOnly Property Controlador_Parcelamento As Classe_Formas_Recebimento_Pagamento_Parcela_v2
+    ''' <summary>The settlement's cheques, card slips and installments, in that order.</summary>
+    Public ReadOnly Property Formas_Contas As IEnumerable(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)
+        Get
+            Return Controlador_Cheques.Lista_Formas_Contas.Concat(Controlador_Cartoes.Lista_Formas_Contas).Concat(Controlador_Parcelamento.Lista_Formas_Contas)
+        End Get
+    End Property
     ''' <summary>The paid account a card settlement generates, written with the settlement when validated.</summary>
     Public ReadOnly Property Controlador_Conta_Paga_Cartao As New Classe_Formas_Recebimento_Pagamento_Conta_Paga_Cartao
 
@@ -672,7 +678,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
                 Dim Registro = _Linha.Ordem
                 Dim Formas = Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)()
                 Formas.RemoveRange(Formas.Where(Function(F) F.Ordem_Formas_Recebimento_Pagamento = Registro).ToList())
-                For Each Forma In Controlador_Cheques.Lista_Formas_Contas.Concat(Controlador_Cartoes.Lista_Formas_Contas).Concat(Controlador_Parcelamento.Lista_Formas_Contas)
+                For Each Forma In Formas_Contas
                     Formas.Add(New Financeiro_Formas_Recebimento_Pagamento_Contas_v2 With {
                         .Ordem_Formas_Recebimento_Pagamento = Registro, .Ordem_Cli_For = Forma.Ordem_Cli_For, .Tipo = Forma.Tipo,
                         .Numero_Parcela = Forma.Numero_Parcela, .Quantidade_Parcelas = Forma.Quantidade_Parcelas, .Data_Vencimento = Forma.Data_Vencimento,
@@ -831,8 +837,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
             Contas.Remove(Anterior)
         Next
         Dim Data = If(Registro.Data, Date.Today)
-        Dim Novas = Formas.Controlador_Cheques.Lista_Formas_Contas.Concat(Formas.Controlador_Cartoes.Lista_Formas_Contas).Concat(Formas.Controlador_Parcelamento.Lista_Formas_Contas).
-            Select(Function(Forma) Formas.Conta_Da_Forma(Forma, Registro.Pagar_Receber, "Movimento " & Movimento.Sequencia,
+        Dim Novas = Formas.Formas_Contas.Select(Function(Forma) Formas.Conta_Da_Forma(Forma, Registro.Pagar_Receber, "Movimento " & Movimento.Sequencia,
                                                          If(Forma.Ordem_Cli_For <> 0, Forma.Ordem_Cli_For, Movimento.Ordem_Cli_For), Movimento.Ordem_Filial,
                                                          Ordem_Plano_Contas3, Movimento.Ordem_Vendedor1, Movimento.Ordem_Vendedor2, Data, Formas.Tela_Origem)).ToList()
         For Each Conta In Novas
@@ -845,6 +850,27 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
         Next
         Movimento.Ordem_Financeiro = Pai
     End Sub
+
+    ''' <summary>
+    ''' Adds in Contexto the settlement's forms (Formas_Contas) under the settlement written (Linha.Ordem; of its person
+    ''' when a form names none) and the open account each becomes (Conta_Da_Forma, of the settlement's kind, described by
+    ''' Descricao, of the branch, chart of accounts and sellers given, issued on Data, from the screen Origem), which are
+    ''' returned.
+    ''' </summary>
+    Public Function Adicionar_Formas_Contas(Contexto As S9DbContext, Descricao As String, Ordem_Filial As Integer, Ordem_Plano_Contas3 As Integer,
+                                            Vendedor1 As Integer, Vendedor2 As Integer, Data As Date, Origem As Tela_De_Origem) As List(Of Financeiro_Contas)
+        Dim Contas As New List(Of Financeiro_Contas)
+        For Each Forma In Formas_Contas.ToList()
+            Forma.Ordem_Formas_Recebimento_Pagamento = _Linha.Ordem
+            If Forma.Ordem_Cli_For = 0 Then Forma.Ordem_Cli_For = _Linha.Ordem_Cli_For
+            Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)().Add(Forma)
+            Dim Conta = Conta_Da_Forma(Forma, Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipo_Recebimento_Pagamento), Descricao, Forma.Ordem_Cli_For, Ordem_Filial,
+                                       Ordem_Plano_Contas3, Vendedor1, Vendedor2, Data, Origem)
+            Contexto.Set(Of Financeiro_Contas)().Add(Conta)
+            Contas.Add(Conta)
+        Next
+        Return Contas
+    End Function
 
     ''' <summary>
     ''' The open account a form of this settlement (a cheque, card slip or installment) becomes once the settlement is
