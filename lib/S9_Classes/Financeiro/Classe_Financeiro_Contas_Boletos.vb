@@ -102,7 +102,10 @@ Public Class Classe_Financeiro_Contas_Boletos
                 Dim Da_Remessa = Registros.Where(Function(R) R.Ordem_Conta_Bancaria = Ordem_Conta_Bancaria AndAlso R.Numero_Remessa = Numero).ToList().
                     Concat(Pendentes).Distinct().OrderBy(Function(R) R.Ordem).ToList()
                 Dim Conta_Bancaria = Contexto.Set(Of Contas_Bancarias)().First(Function(C) C.Ordem = Ordem_Conta_Bancaria)
-                Dim Boletos = Da_Remessa.Select(Function(R) Boleto_Do_Registro(Contexto, R, Conta_Bancaria)).ToList()
+                Dim Ordem_Banco = Conta_Bancaria.Ordem_Banco
+                Dim Layout = Layout_Do_Banco(Contexto.Set(Of Bancos)().First(Function(B) B.Ordem = Ordem_Banco), Conta_Bancaria)
+                If Layout Is Nothing Then Throw New InvalidOperationException("O banco da conta bancária " & Conta_Bancaria.Nome & " não emite boletos.")
+                Dim Boletos = Da_Remessa.Select(Function(R) Boleto_Do_Registro(Contexto, R, Conta_Bancaria, Layout.Banco)).ToList()
                 IO.Directory.CreateDirectory(Pasta_Remessa)
                 Dim Arquivo = IO.Path.Combine(Pasta_Remessa, "CB" & Conta_Bancaria.Codigo & "_" & Numero.ToString("000000") & ".REM")
                 Dim Linhas = JaltaRio_Boletos.Remessa_Cnab.Linhas(Conta_Bancaria.Layout_Cnab, Numero, Data, Boletos)
@@ -117,16 +120,14 @@ Public Class Classe_Financeiro_Contas_Boletos
         End Using
     End Sub
 
-    ''' <summary>The slip of a record's account, as the generator makes it (Classe_Gera_Boletos.Montar_Boleto).</summary>
-    Private Shared Function Boleto_Do_Registro(Contexto As S9DbContext, Registro As Financeiro_Contas_Cnab, Conta_Bancaria As Contas_Bancarias) As JaltaRio_Boletos.Boleto
+    ''' <summary>The slip of a record's account at the bank given, as the generator makes it (Classe_Gera_Boletos.Montar_Boleto).</summary>
+    Private Shared Function Boleto_Do_Registro(Contexto As S9DbContext, Registro As Financeiro_Contas_Cnab, Conta_Bancaria As Contas_Bancarias,
+                                               Banco As JaltaRio_Boletos.Bancos) As JaltaRio_Boletos.Boleto
         Dim Ordem_Conta = Registro.Ordem_Financeiro_Contas
         Dim Conta = Contexto.Set(Of Financeiro_Contas)().AsNoTracking().First(Function(C) C.Ordem = Ordem_Conta)
-        Dim Ordem_Banco = Conta_Bancaria.Ordem_Banco
-        Dim Layout = Layout_Do_Banco(Contexto.Set(Of Bancos)().First(Function(B) B.Ordem = Ordem_Banco), Conta_Bancaria)
-        If Layout Is Nothing Then Throw New InvalidOperationException("O banco da conta bancária " & Conta_Bancaria.Nome & " não emite boletos.")
         Dim Filial = Contexto.Set(Of Filiais)().AsNoTracking().FirstOrDefault(Function(F) F.Ordem = Conta.Ordem_Filial)
         Dim Cliente = Contexto.Set(Of Cli_For)().AsNoTracking().First(Function(C) C.Ordem = Conta.Ordem_Cli_For)
-        Dim Slip = Classe_Gera_Boletos.Montar_Boleto(Layout.Banco, Conta, Conta_Bancaria, Filial, Cliente, "")
+        Dim Slip = Classe_Gera_Boletos.Montar_Boleto(Banco, Conta, Conta_Bancaria, Filial, Cliente, "")
         Slip.Calcular_Codigo_de_Barras()
         Return Slip
     End Function
