@@ -250,7 +250,6 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
         If Linha.Situacao = Codigo(Situacao_Conta.Cancelada) Then Throw New Campo_Incorreto("Situação", "Contas canceladas não podem ser corrigidas.")
     End Sub
 
-    ''' <summary>The database this entry works on (its connection), for the slips made from it.</summary>
     ''' <summary>The account; its CNAB remittance file (Arquivo_Cnab) is read again with it.</summary>
     Public Overrides Property Linha As Financeiro_Contas
         Get
@@ -270,6 +269,7 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
         End Get
     End Property
 
+    ''' <summary>The database this entry works on (its connection), for the slips made from it.</summary>
     Public ReadOnly Property Ambiente_Corrente As String
         Get
             Return Conexao
