@@ -194,9 +194,16 @@ Public Class Recebimento_Pagamento_Testes
         Assert.Equal(15D, Da_Empresa.Valor_Pago)
     End Sub
 
-    <Fact>
-    Public Sub Troco_Transformado_Em_Credito_Vira_Credito_Do_Cliente_E_Nao_Sai_Do_Caixa()
-        Dim Com_Troco = Recebimento(Conta(90D, Date.Today))
+    ''' <summary>
+    ''' The change kept as credit leaves the cash: in a receipt it becomes the customer's credit (a payable), in a payment
+    ''' the mirror, the supplier's debt (a receivable).
+    ''' </summary>
+    <Theory>
+    <InlineData(Pagar_Receber.Receber, Pagar_Receber.Pagar)>
+    <InlineData(Pagar_Receber.Pagar, Pagar_Receber.Receber)>
+    Public Sub Troco_Transformado_Em_Credito_Vira_Credito_Do_Cliente_E_Nao_Sai_Do_Caixa(Tipo As Pagar_Receber, Tipo_Credito As Pagar_Receber)
+        Dim Com_Troco As New Classe_Formas_Recebimento_Pagamento_v2(Tipo, If(Tipo = Pagar_Receber.Pagar, Tela_De_Origem.Contas_A_Pagar, Tela_De_Origem.Contas_A_Receber), 0, 0, 0,
+                                                                     New ObservableCollection(Of Informacoes_Contas_Recebimento_Pagamento)({Conta(90D, Date.Today)}))
         Com_Troco.Linha.Dinheiro_Valor = 100D
         Com_Troco.Confirmar_Recebimento(False)
         Assert.Null(Classe_Financeiro_Contas_Manutencao_v2.Troco_Em_Credito(Com_Troco, 5, 1, #5/4/2026#, "Baixa"))
@@ -206,28 +213,9 @@ Public Class Recebimento_Pagamento_Testes
         Dim Credito = Classe_Financeiro_Contas_Manutencao_v2.Troco_Em_Credito(Com_Troco, 5, 1, #5/4/2026#, "Baixa")
 
         Assert.Equal(10D, Credito.Valor_Total)
-        Assert.Equal(Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Pagar), Credito.Pagar_Receber)
+        Assert.Equal(Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipo_Credito), Credito.Pagar_Receber)
         Assert.Equal(5, Credito.Ordem_Cli_For)
         Assert.Equal(0D, Com_Troco.Linha.Troco)
-    End Sub
-
-    ''' <summary>A payment's change kept as credit and its tab amount are the mirror of a receipt's: the supplier owes them.</summary>
-    <Fact>
-    Public Sub Pagamento_Com_Troco_Em_Credito_E_Conta_Caderno_Fica_Com_O_Fornecedor()
-        Dim Pagamento As New Classe_Formas_Recebimento_Pagamento_v2(Pagar_Receber.Pagar, Tela_De_Origem.Contas_A_Pagar, 0, 0, 0,
-                                                                     New ObservableCollection(Of Informacoes_Contas_Recebimento_Pagamento)({Conta(90D, Date.Today)}))
-        Pagamento.Linha.Dinheiro_Valor = 80D
-        Pagamento.Linha.Conta_Caderno_Valor = 20D
-        Pagamento.Transforma_Troco_Em_Credito = True
-        Pagamento.Confirmar_Recebimento(False)
-
-        Dim Credito = Classe_Financeiro_Contas_Manutencao_v2.Troco_Em_Credito(Pagamento, 5, 1, #5/4/2026#, "Pagamento")
-        Dim Caderno = Classe_Financeiro_Contas_Manutencao_v2.Lancamento_Conta_Caderno(Pagamento, 5, 1, #5/4/2026#, "Pagamento")
-
-        Assert.Equal(10D, Credito.Valor_Total)
-        Assert.Equal(Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber), Credito.Pagar_Receber)
-        Assert.Equal(20D, Caderno.Valor_Base)
-        Assert.Equal("E", Caderno.Tipo_Operacao)
     End Sub
 
     ''' <summary>
@@ -284,9 +272,16 @@ Public Class Recebimento_Pagamento_Testes
         Assert.Equal(Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Pagar), Credito.Pagar_Receber)
     End Sub
 
-    <Fact>
-    Public Sub Valores_Em_Conta_Caderno_E_Conta_Bancaria_Viram_Lancamentos()
-        Dim Controlador = Recebimento(Conta(100D, Date.Today))
+    ''' <summary>
+    ''' The tab and bank amounts become entries: in a receipt a purchase on the customer's tab and a bank credit, in a
+    ''' payment the mirror, a return the company owes the supplier and a bank debit.
+    ''' </summary>
+    <Theory>
+    <InlineData(Pagar_Receber.Receber, "S", Credito_Debito.Credito)>
+    <InlineData(Pagar_Receber.Pagar, "E", Credito_Debito.Debito)>
+    Public Sub Valores_Em_Conta_Caderno_E_Conta_Bancaria_Viram_Lancamentos(Tipo As Pagar_Receber, Operacao_Caderno As String, Bancario_Credito_Debito As Credito_Debito)
+        Dim Controlador As New Classe_Formas_Recebimento_Pagamento_v2(Tipo, If(Tipo = Pagar_Receber.Pagar, Tela_De_Origem.Contas_A_Pagar, Tela_De_Origem.Contas_A_Receber), 0, 0, 0,
+                                                                       New ObservableCollection(Of Informacoes_Contas_Recebimento_Pagamento)({Conta(100D, Date.Today)}))
         Controlador.Linha.Conta_Caderno_Valor = 60D
         Controlador.Linha.Conta_Bancaria_Valor = 40D
         Assert.Equal("Conta Bancária", Assert.Throws(Of Campo_Obrigatorio_Branco)(
@@ -298,10 +293,10 @@ Public Class Recebimento_Pagamento_Testes
 
         Assert.Equal(60D, Caderno.Valor_Base)
         Assert.Equal(5, Caderno.Ordem_Cli_For)
-        Assert.Equal("S", Caderno.Tipo_Operacao)
+        Assert.Equal(Operacao_Caderno, Caderno.Tipo_Operacao)
         Assert.Equal(40D, Bancario.Valor)
         Assert.Equal(3, Bancario.Ordem_Conta_Bancaria)
-        Assert.Equal(Classe_Financeiro_Contas_Filtros_v2.Codigo(Credito_Debito.Credito), Bancario.Credito_Debito)
+        Assert.Equal(Classe_Financeiro_Contas_Filtros_v2.Codigo(Bancario_Credito_Debito), Bancario.Credito_Debito)
     End Sub
 
 End Class
