@@ -250,7 +250,6 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
         If Linha.Situacao = Codigo(Situacao_Conta.Cancelada) Then Throw New Campo_Incorreto("Situação", "Contas canceladas não podem ser corrigidas.")
     End Sub
 
-    ''' <summary>The database this entry works on (its connection), for the slips made from it.</summary>
     ''' <summary>The account; its CNAB remittance file (Arquivo_Cnab) is read again with it.</summary>
     Public Overrides Property Linha As Financeiro_Contas
         Get
@@ -270,6 +269,7 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
         End Get
     End Property
 
+    ''' <summary>The database this entry works on (its connection), for the slips made from it.</summary>
     Public ReadOnly Property Ambiente_Corrente As String
         Get
             Return Conexao
@@ -328,13 +328,7 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
             If Baixadas_Desde(Geradas) Then
                 Throw New Campo_Incorreto("Situação", "Contas geradas neste recebimento já foram baixadas; desfaça-as antes.")
             End If
-            Dim Creditos = Contexto.Set(Of View_Financeiro_Credito)()
-            Dim Cadernos = Contexto.Set(Of View_Financeiro_Contas_Busca_Conta_Caderno)()
-            Dim Bancarios = Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)()
-            Creditos.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).Load()
-            Cadernos.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).Load()
-            Bancarios.Where(Function(B) B.Ordem_Formas_Recebimento_Pagamento_Origem = Registro OrElse B.Ordem_Formas_Recebimento_Pagamento = Registro).Load()
-            Classe_Formas_Recebimento_Pagamento_v2.Desfazer_Lancamentos(Registro, Contas, Creditos.Local, Cadernos.Local, Bancarios.Local)
+            Classe_Formas_Recebimento_Pagamento_v2.Desfazer_Lancamentos(Contexto, Registro, True)
             Contas.RemoveRange(Geradas)
             For Each Conta In Contas.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento = Registro).ToList()
                 Conta.Valor_Pago -= Conta.Valor_Total_Cobrado

@@ -151,16 +151,9 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
                 Next
                 Repassar_Cheques_E_Lancamentos(Formas, Contas, Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)(), Registro.Ordem, Primeira.Ordem_Cli_For, Data)
 
-                Dim Formas_Contas = Formas.Controlador_Cheques.Lista_Formas_Contas.Concat(Formas.Controlador_Cartoes.Lista_Formas_Contas).
-                                    Concat(Formas.Controlador_Parcelamento.Lista_Formas_Contas).ToList()
-                For Each Forma In Formas_Contas
-                    Forma.Ordem_Formas_Recebimento_Pagamento = Registro.Ordem
-                    If Forma.Ordem_Cli_For = 0 Then Forma.Ordem_Cli_For = Registro.Ordem_Cli_For
-                    Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)().Add(Forma)
-                    Dim Conta = Formas.Conta_Da_Forma(Forma, Classe_Financeiro_Contas_Filtros_v2.Codigo(Formas.Tipo_Recebimento_Pagamento), Primeira.Descricao, Forma.Ordem_Cli_For, Primeira.Ordem_Filial,
-                                                      Primeira.Ordem_Plano_Contas3, Primeira.Ordem_Vendedor1, Primeira.Ordem_Vendedor2, Data, Tela_Origem)
+                For Each Conta In Formas.Adicionar_Formas_Contas(Contexto, Primeira.Descricao, Primeira.Ordem_Filial, Primeira.Ordem_Plano_Contas3,
+                                                                 Primeira.Ordem_Vendedor1, Primeira.Ordem_Vendedor2, Data, Tela_Origem)
                     Conta.Ordem_Financeiro_Relacao = Primeira.Ordem
-                    Contas.Add(Conta)
                 Next
                 Dim Conta_Paga = Formas.Controlador_Conta_Paga_Cartao.Gerar_Conta(Primeira.Ordem_Filial, Registro.Ordem_Caixa, Data, Tela_Origem)
                 If Conta_Paga IsNot Nothing Then
@@ -200,7 +193,7 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
 
     ''' <summary>
     ''' The credit the settlement used (Linha.Credito_Valor) taken off the open credit of Ordem_Cli_For as a credit given back
-    ''' takes it (Classe_Financeiro_Credito_Lancamento.Retirar_Credito on the open credit accounts, which raises
+    ''' takes it (Classe_Financeiro_Credito_Lancamento.Retirar_Credito_Partes on the open credit accounts, which raises
     ''' Campo_Incorreto when the credit open is less): the customer's credit with the company, or in a payment the
     ''' company's credit with the supplier (Formas.Tipo_Credito). One credit entry of the part taken from each account,
     ''' none when no credit was used.
@@ -211,11 +204,9 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
         Dim Valor = Formas.Linha.Credito_Valor
         If Valor <= 0 Then Return New List(Of View_Financeiro_Credito)
         Dim Abertas = Classe_Financeiro_Credito_Lancamento.Contas_Credito_Abertas(Contas, Entradas, Ordem_Cli_For, Formas.Tipo_Credito)
-        Dim Antes = Abertas.Select(Function(C) C.Valor_Pago).ToList()
-        Classe_Financeiro_Credito_Lancamento.Retirar_Credito(Abertas, Valor, Data)
-        Return Abertas.Select(Function(C, I) New View_Financeiro_Credito With {
-            .Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Ordem_Cli_For, .Ordem_Financeiro_Contas = C.Ordem, .Data = Data, .Valor = C.Valor_Pago - Antes(I),
-            .Descricao = Descricao, .Acao = CInt(Credito_Fornecedor_Acao_Valor_Movimentado.Retirada_Empresa_Para_Cliente).ToString()}).Where(Function(E) E.Valor <> 0).ToList()
+        Return Classe_Financeiro_Credito_Lancamento.Retirar_Credito_Partes(Abertas, Valor, Data).Select(Function(P) New View_Financeiro_Credito With {
+            .Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Ordem_Cli_For, .Ordem_Financeiro_Contas = P.Conta.Ordem, .Data = Data, .Valor = P.Parte,
+            .Descricao = Descricao, .Acao = CInt(Credito_Fornecedor_Acao_Valor_Movimentado.Retirada_Empresa_Para_Cliente).ToString()}).ToList()
     End Function
 
     ''' <summary>
@@ -244,14 +235,14 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
         Return Conta_Credito(Formas, Formas.Credito_Troca, Formas.Ordem_Plano_Contas3_Troca, Ordem_Cli_For, Ordem_Filial, Data, Descricao)
     End Function
 
-    ''' <summary>An open credit account of Valor: payable to the customer of a receipt, receivable from the supplier of a payment.</summary>
+    ''' <summary>
+    ''' An open credit account of Valor (Classe_Financeiro_Credito_Lancamento.Conta_Credito): payable to the customer of a
+    ''' receipt, receivable from the supplier of a payment.
+    ''' </summary>
     Private Shared Function Conta_Credito(Formas As Classe_Formas_Recebimento_Pagamento_v2, Valor As Decimal, Ordem_Plano_Contas3 As Integer, Ordem_Cli_For As Integer,
                                           Ordem_Filial As Integer, Data As Date, Descricao As String) As Financeiro_Contas
-        Return New Financeiro_Contas With {
-            .Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(If(Formas.Tipo_Recebimento_Pagamento = Pagar_Receber.Pagar, Pagar_Receber.Receber, Pagar_Receber.Pagar)),
-            .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto),
-            .Tela_Origem = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_De_Origem.Financeiro_Credito_Cliente), .Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Ordem_Cli_For,
-            .Ordem_Plano_Contas3 = Ordem_Plano_Contas3, .Data_Emissao = Data, .Data_Vencimento = Data, .Descricao = Descricao, .Valor_Base = Valor, .Valor_Total = Valor}
+        Return Classe_Financeiro_Credito_Lancamento.Conta_Credito(If(Formas.Tipo_Recebimento_Pagamento = Pagar_Receber.Pagar, Pagar_Receber.Receber, Pagar_Receber.Pagar),
+                                                                  Valor, Ordem_Plano_Contas3, Ordem_Cli_For, Ordem_Filial, Data, Descricao)
     End Function
 
     ''' <summary>

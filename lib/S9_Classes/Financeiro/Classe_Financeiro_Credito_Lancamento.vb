@@ -54,11 +54,17 @@ Public Class Classe_Financeiro_Credito_Lancamento
     ''' <summary>The entry is described by its service order: left blank, its description names the order (Numero_Ordem_Servico).</summary>
     Public Property Descricao_Ordem_Servico As Boolean
 
-    ''' <summary>A new entry of today, posted to the fixed credit account of customers and suppliers (the sale's and service order's credit screens set their own after it).</summary>
+    ''' <summary>
+    ''' A new entry of today, posted to the credit account already chosen (the points converted into credit choose it
+    ''' before) or, with none, to the fixed credit account of customers and suppliers (the sale's and service order's
+    ''' credit screens set their own after it).
+    ''' </summary>
     Public Overrides Sub Nova_Linha()
         MyBase.Nova_Linha()
         Linha.Data = Date.Today
-        Detalhe_Plano_Contas3.Valor_Chave = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Plano_Contas3_Fixos.Credito_Cli_For)
+        If String.IsNullOrWhiteSpace(Convert.ToString(Detalhe_Plano_Contas3.Valor_Chave)) Then
+            Detalhe_Plano_Contas3.Valor_Chave = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Plano_Contas3_Fixos.Credito_Cli_For)
+        End If
     End Sub
 
     ''' <summary>The credit entries of the customer chosen (every customer when none) and of the branch chosen, that pass Filtro_Busca, latest first.</summary>
@@ -84,28 +90,59 @@ Public Class Classe_Financeiro_Credito_Lancamento
     End Function
 
     ''' <summary>
-    ''' Takes Valor from the open credit accounts given, oldest first: each is paid as far as the value goes and
-    ''' settled when paid in full. Raises Campo_Incorreto (Valor) when the credit open is less than the value.
-    ''' Returns the first account touched.
+    ''' An open credit account of Valor of Ordem_Cli_For at the branch Ordem_Filial, under the plan of accounts given, issued
+    ''' and due on Data: payable (Tipo Pagar: the customer's credit with the company) or receivable (Receber: the
+    ''' company's credit with the supplier).
     ''' </summary>
-    Public Shared Function Retirar_Credito(Abertas As IList(Of Financeiro_Contas), Valor As Decimal, Data As Date) As Financeiro_Contas
-        Dim Saldo = Abertas.Sum(Function(C) C.Valor_Total - C.Valor_Pago)
-        If Valor > Saldo Then Throw New Campo_Incorreto("Valor", "O crédito em aberto (" & Saldo.ToString("N2") & ") é menor que o valor a retirar.")
+    Public Shared Function Conta_Credito(Tipo As Pagar_Receber, Valor As Decimal, Ordem_Plano_Contas3 As Integer, Ordem_Cli_For As Integer,
+                                         Ordem_Filial As Integer, Data As Date, Descricao As String) As Financeiro_Contas
+        Return New Financeiro_Contas With {
+            .Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipo),
+            .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto),
+            .Tela_Origem = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_De_Origem.Financeiro_Credito_Cliente),
+            .Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Ordem_Cli_For, .Ordem_Plano_Contas3 = Ordem_Plano_Contas3,
+            .Data_Emissao = Data, .Data_Vencimento = Data, .Descricao = Descricao, .Valor_Base = Valor, .Valor_Total = Valor}
+    End Function
+
+    ''' <summary>
+    ''' Pays Valor into the accounts given, in their order: each takes into its Valor_Pago as much of what is left as it
+    ''' has open (Valor_Total - Valor_Pago), until nothing is left. Returns each account paid with the part it took.
+    ''' </summary>
+    Public Shared Function Repartir_Valor(Contas As IEnumerable(Of Financeiro_Contas), Valor As Decimal) As List(Of (Conta As Financeiro_Contas, Parte As Decimal))
+        Dim Partes As New List(Of (Conta As Financeiro_Contas, Parte As Decimal))
         Dim Resta = Valor
-        Dim Primeira As Financeiro_Contas = Nothing
-        For Each Conta In Abertas
+        For Each Conta In Contas
             If Resta <= 0 Then Exit For
             Dim Parte = Math.Min(Resta, Conta.Valor_Total - Conta.Valor_Pago)
             If Parte <= 0 Then Continue For
             Conta.Valor_Pago += Parte
             Resta -= Parte
+            Partes.Add((Conta, Parte))
+        Next
+        Return Partes
+    End Function
+
+    ''' <summary>
+    ''' Takes Valor from the open credit accounts given, oldest first (Repartir_Valor): each is paid as far as the value
+    ''' goes and settled when paid in full. Raises Campo_Incorreto (Valor) when the credit open is less than the value.
+    ''' Returns each account touched with the part taken from it.
+    ''' </summary>
+    Public Shared Function Retirar_Credito_Partes(Abertas As IList(Of Financeiro_Contas), Valor As Decimal, Data As Date) As List(Of (Conta As Financeiro_Contas, Parte As Decimal))
+        Dim Saldo = Abertas.Sum(Function(C) C.Valor_Total - C.Valor_Pago)
+        If Valor > Saldo Then Throw New Campo_Incorreto("Valor", "O crédito em aberto (" & Saldo.ToString("N2") & ") é menor que o valor a retirar.")
+        Dim Partes = Repartir_Valor(Abertas, Valor)
+        For Each Conta In Partes.Select(Function(P) P.Conta)
             If Conta.Valor_Pago >= Conta.Valor_Total Then
                 Conta.Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Efetivada)
                 Conta.Data_Pagamento = Data
             End If
-            If Primeira Is Nothing Then Primeira = Conta
         Next
-        Return Primeira
+        Return Partes
+    End Function
+
+    ''' <summary>Takes Valor from the open credit accounts given (Retirar_Credito_Partes); returns the first account touched.</summary>
+    Public Shared Function Retirar_Credito(Abertas As IList(Of Financeiro_Contas), Valor As Decimal, Data As Date) As Financeiro_Contas
+        Return Retirar_Credito_Partes(Abertas, Valor, Data).Select(Function(P) P.Conta).FirstOrDefault()
     End Function
 
     ''' <summary>
@@ -133,13 +170,7 @@ Public Class Classe_Financeiro_Credito_Lancamento
 
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
             If Acao_Valor_Movimentado = Credito_Fornecedor_Acao_Valor_Movimentado.Pagamento_Cliente_Para_Empresa Then
-                Dim Conta As New Financeiro_Contas With {
-                    .Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Pagar),
-                    .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto),
-                    .Tela_Origem = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_De_Origem.Financeiro_Credito_Cliente),
-                    .Ordem_Filial = Filial, .Ordem_Cli_For = Cli_For, .Ordem_Plano_Contas3 = Plano,
-                    .Data_Emissao = Data, .Data_Vencimento = Data, .Descricao = Linha.Descricao,
-                    .Valor_Base = Linha.Valor, .Valor_Total = Linha.Valor}
+                Dim Conta = Conta_Credito(Pagar_Receber.Pagar, Linha.Valor, Plano, Cli_For, Filial, Data, Linha.Descricao)
                 Contexto.Set(Of Financeiro_Contas)().Add(Conta)
                 Contexto.SaveChanges()
                 Linha.Ordem_Financeiro_Contas = Conta.Ordem

@@ -39,6 +39,12 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     Public ReadOnly Property Controlador_Cheques As Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2
     Public ReadOnly Property Controlador_Cartoes As Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2
     Public ReadOnly Property Controlador_Parcelamento As Classe_Formas_Recebimento_Pagamento_Parcela_v2
+    ''' <summary>The settlement's cheques, card slips and installments, in that order.</summary>
+    Public ReadOnly Property Formas_Contas As IEnumerable(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)
+        Get
+            Return Controlador_Cheques.Lista_Formas_Contas.Concat(Controlador_Cartoes.Lista_Formas_Contas).Concat(Controlador_Parcelamento.Lista_Formas_Contas)
+        End Get
+    End Property
     ''' <summary>The paid account a card settlement generates, written with the settlement when validated.</summary>
     Public ReadOnly Property Controlador_Conta_Paga_Cartao As New Classe_Formas_Recebimento_Pagamento_Conta_Paga_Cartao
 
@@ -653,14 +659,15 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     ''' cheques, card slips and installments. A movement's settlement carries the movement in Linha.Ordem_Movimento;
     ''' its forms then become the movement's open accounts (Gerar_Contas_Movimento), the chart of accounts the
     ''' movement's operation holds (else the one chosen, Detalhe_Plano_Contas3) theirs, and what it takes and gives
-    ''' besides its forms is written with it (Gravar_Lancamentos: credit, the exchange's credit, tab and bank amounts);
-    ''' not while Gerar_Contas is off (a movement whose financial part is not effected, such as a quote). All in one
-    ''' transaction.
+    ''' besides its forms is written with it (Gravar_Lancamentos: credit, the exchange's credit, tab and bank amounts;
+    ''' what an earlier writing of it wrote reversed first by Desfazer_Lancamentos); not while Gerar_Contas is off (a
+    ''' movement whose financial part is not effected, such as a quote). All in one transaction.
     ''' </summary>
     Public Sub Gravar_Linha(Optional Gerar_Contas As Boolean = True)
         Confirmar_Recebimento(False)
         Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             Using Transacao = Contexto.Database.BeginTransaction()
+                Dim Existia = _Linha.Ordem <> 0
                 If _Linha.Ordem = 0 Then
                     Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Add(_Linha)
                 Else
@@ -671,7 +678,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
                 Dim Registro = _Linha.Ordem
                 Dim Formas = Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)()
                 Formas.RemoveRange(Formas.Where(Function(F) F.Ordem_Formas_Recebimento_Pagamento = Registro).ToList())
-                For Each Forma In Controlador_Cheques.Lista_Formas_Contas.Concat(Controlador_Cartoes.Lista_Formas_Contas).Concat(Controlador_Parcelamento.Lista_Formas_Contas)
+                For Each Forma In Formas_Contas
                     Formas.Add(New Financeiro_Formas_Recebimento_Pagamento_Contas_v2 With {
                         .Ordem_Formas_Recebimento_Pagamento = Registro, .Ordem_Cli_For = Forma.Ordem_Cli_For, .Tipo = Forma.Tipo,
                         .Numero_Parcela = Forma.Numero_Parcela, .Quantidade_Parcelas = Forma.Quantidade_Parcelas, .Data_Vencimento = Forma.Data_Vencimento,
@@ -690,6 +697,10 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
                     Contas.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).Load()
                     Gerar_Contas_Movimento(Me, Movimento_Linha, If(Plano <> 0, Plano, CInt(Val(If(Detalhe_Plano_Contas3.Valor_Salvar, 0)))), Contas.Local, Sub() Contexto.SaveChanges())
                     Contexto.SaveChanges()
+                    If Existia Then
+                        Desfazer_Lancamentos(Contexto, Registro, False)
+                        Contexto.SaveChanges()
+                    End If
                     Gravar_Lancamentos(Contexto, If(_Linha.Ordem_Cli_For <> 0, _Linha.Ordem_Cli_For, Movimento_Linha.Ordem_Cli_For), Movimento_Linha.Ordem_Filial, If(_Linha.Data, Date.Today),
                                        If(Descricao_Contas, "Movimento " & Movimento_Linha.Sequencia))
                     Ordem_Financeiro = Movimento_Linha.Ordem_Financeiro
@@ -706,8 +717,8 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     ''' customer/supplier Ordem_Cli_For of the branch Ordem_Filial on Data: the credit it used taken off the open credit
     ''' (Retirar_Credito_Usado, one entry per credit account touched), the change kept as credit and the exchange's credit
     ''' as credit accounts with their entries (Troco_Em_Credito, Credito_Da_Troca), the tab-account and bank-account amounts
-    ''' as entries (Lancamento_Conta_Caderno, Lancamento_Bancario). What an earlier writing of it wrote is reversed first
-    ''' (Desfazer_Lancamentos; the credit accounts it made go with its open accounts).
+    ''' as entries (Lancamento_Conta_Caderno, Lancamento_Bancario). What an earlier writing of it wrote is reversed by the
+    ''' caller before (Desfazer_Lancamentos; the credit accounts it made go with its open accounts).
     ''' </summary>
     Public Sub Gravar_Lancamentos(Contexto As S9DbContext, Ordem_Cli_For As Integer, Ordem_Filial As Integer, Data As Date, Descricao As String)
         Dim Registro = _Linha.Ordem
@@ -715,11 +726,6 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
         Dim Creditos = Contexto.Set(Of View_Financeiro_Credito)()
         Dim Cadernos = Contexto.Set(Of View_Financeiro_Contas_Busca_Conta_Caderno)()
         Dim Bancarios = Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)()
-        Creditos.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).Load()
-        Cadernos.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).Load()
-        Bancarios.Where(Function(B) B.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).Load()
-        Desfazer_Lancamentos(Registro, Contas, Creditos.Local, Cadernos.Local, Bancarios.Local)
-        Contexto.SaveChanges()
 
         Dim Usados = Classe_Financeiro_Contas_Manutencao_v2.Retirar_Credito_Usado(Me, Contas, Creditos, Ordem_Cli_For, Ordem_Filial, Data, Descricao)
         Dim Contas_Credito = {Classe_Financeiro_Contas_Manutencao_v2.Troco_Em_Credito(Me, Ordem_Cli_For, Ordem_Filial, Data, Descricao),
@@ -749,6 +755,24 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
             Creditos.Add(Entrada)
         Next
         Contexto.SaveChanges()
+    End Sub
+
+    ''' <summary>
+    ''' Reads in Contexto what the settlement Registro wrote besides its forms (its credit, tab-account and bank entries;
+    ''' with Tomados also the unidentified bank entries it took in) and reverses it there (Desfazer_Lancamentos), unsaved.
+    ''' </summary>
+    Public Shared Sub Desfazer_Lancamentos(Contexto As S9DbContext, Registro As Integer, Tomados As Boolean)
+        Dim Creditos = Contexto.Set(Of View_Financeiro_Credito)()
+        Dim Cadernos = Contexto.Set(Of View_Financeiro_Contas_Busca_Conta_Caderno)()
+        Dim Bancarios = Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)()
+        Creditos.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).Load()
+        Cadernos.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).Load()
+        If Tomados Then
+            Bancarios.Where(Function(B) B.Ordem_Formas_Recebimento_Pagamento_Origem = Registro OrElse B.Ordem_Formas_Recebimento_Pagamento = Registro).Load()
+        Else
+            Bancarios.Where(Function(B) B.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).Load()
+        End If
+        Desfazer_Lancamentos(Registro, Contexto.Set(Of Financeiro_Contas)(), Creditos.Local, Cadernos.Local, Bancarios.Local)
     End Sub
 
     ''' <summary>
@@ -813,8 +837,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
             Contas.Remove(Anterior)
         Next
         Dim Data = If(Registro.Data, Date.Today)
-        Dim Novas = Formas.Controlador_Cheques.Lista_Formas_Contas.Concat(Formas.Controlador_Cartoes.Lista_Formas_Contas).Concat(Formas.Controlador_Parcelamento.Lista_Formas_Contas).
-            Select(Function(Forma) Formas.Conta_Da_Forma(Forma, Registro.Pagar_Receber, "Movimento " & Movimento.Sequencia,
+        Dim Novas = Formas.Formas_Contas.Select(Function(Forma) Formas.Conta_Da_Forma(Forma, Registro.Pagar_Receber, "Movimento " & Movimento.Sequencia,
                                                          If(Forma.Ordem_Cli_For <> 0, Forma.Ordem_Cli_For, Movimento.Ordem_Cli_For), Movimento.Ordem_Filial,
                                                          Ordem_Plano_Contas3, Movimento.Ordem_Vendedor1, Movimento.Ordem_Vendedor2, Data, Formas.Tela_Origem)).ToList()
         For Each Conta In Novas
@@ -827,6 +850,27 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
         Next
         Movimento.Ordem_Financeiro = Pai
     End Sub
+
+    ''' <summary>
+    ''' Adds in Contexto the settlement's forms (Formas_Contas) under the settlement written (Linha.Ordem; of its person
+    ''' when a form names none) and the open account each becomes (Conta_Da_Forma, of the settlement's kind, described by
+    ''' Descricao, of the branch, chart of accounts and sellers given, issued on Data, from the screen Origem), which are
+    ''' returned.
+    ''' </summary>
+    Public Function Adicionar_Formas_Contas(Contexto As S9DbContext, Descricao As String, Ordem_Filial As Integer, Ordem_Plano_Contas3 As Integer,
+                                            Vendedor1 As Integer, Vendedor2 As Integer, Data As Date, Origem As Tela_De_Origem) As List(Of Financeiro_Contas)
+        Dim Contas As New List(Of Financeiro_Contas)
+        For Each Forma In Formas_Contas.ToList()
+            Forma.Ordem_Formas_Recebimento_Pagamento = _Linha.Ordem
+            If Forma.Ordem_Cli_For = 0 Then Forma.Ordem_Cli_For = _Linha.Ordem_Cli_For
+            Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)().Add(Forma)
+            Dim Conta = Conta_Da_Forma(Forma, Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipo_Recebimento_Pagamento), Descricao, Forma.Ordem_Cli_For, Ordem_Filial,
+                                       Ordem_Plano_Contas3, Vendedor1, Vendedor2, Data, Origem)
+            Contexto.Set(Of Financeiro_Contas)().Add(Conta)
+            Contas.Add(Conta)
+        Next
+        Return Contas
+    End Function
 
     ''' <summary>
     ''' The open account a form of this settlement (a cheque, card slip or installment) becomes once the settlement is
