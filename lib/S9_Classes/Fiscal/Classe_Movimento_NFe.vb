@@ -307,7 +307,7 @@ Public Class Classe_Movimento_NFe
                                         If Not String.IsNullOrEmpty(Pasta_Exportacao) Then File.WriteAllText(Path.Combine(Pasta_Exportacao, Nota.Chave_Acesso & "-nfe.xml"), Nota.XML_NFe)
                                         Gravar_Situacao(Nota, "X", "Exportada para envio por programa externo.")
                                     Else
-                                        Gravar_Autorizacao(Nota, Retorno_Consulta_Situacao.Ler_Autorizacao(New Servico_NFe_SEFAZ().Autorizar(Nota.XML_NFe, UF_Filial(), Producao_Filial())))
+                                        Enviar_Autorizacao(Nota)
                                     End If
                                 Catch ex As Exception
                                     Erros.Add("Sequência " & Nota.Sequencia & ": " & ex.Message)
@@ -350,14 +350,10 @@ Public Class Classe_Movimento_NFe
             Item_Selecionado = Linha
             Dim Resposta = Retorno_Consulta_Situacao.Ler(New Servico_NFe_SEFAZ().Consultar_Situacao(Linha.Chave_Acesso, UF_Filial(), Producao_Filial()))
             RetconsSitNFe = Resposta
-            If Resposta.cStat = 100 Then
-                Linha.Protocolo_Autorizacao = Resposta.nProt
-                Gravar_Situacao(Linha, "A", Resposta.xMotivo)
-                Gravar_Documento_Fiscal(Linha)
+            If Gravar_Autorizacao(Linha, Resposta) Then
                 RaiseEvent Processar_Impressao_Danfe()
             Else
                 Nota_Enviada_Com_Erro = True
-                Gravar_Situacao(Linha, "E", Resposta.cStat & " - " & Resposta.xMotivo)
             End If
         Catch ex As Exception
             Nota_Enviada_Com_Erro = True
@@ -386,18 +382,29 @@ Public Class Classe_Movimento_NFe
     End Sub
 
     ''' <summary>
-    ''' Writes the SEFAZ's answer to the sending of a note: authorised (cStat 100) the note keeps its protocol and the
-    ''' movement's fiscal document is written; any other answer is kept in the note (E) and thrown with its reason.
+    ''' Sends the note to the SEFAZ for authorisation and writes its answer (Gravar_Autorizacao); a note not authorised
+    ''' is thrown with its reason.
     ''' </summary>
-    Private Sub Gravar_Autorizacao(Nota As View_Movimento_Resumo_NFe, Resposta As Retorno_Consulta_Situacao)
+    Private Sub Enviar_Autorizacao(Nota As View_Movimento_Resumo_NFe)
+        If Not Gravar_Autorizacao(Nota, Retorno_Consulta_Situacao.Ler_Autorizacao(New Servico_NFe_SEFAZ().Autorizar(Nota.XML_NFe, UF_Filial(), Producao_Filial()))) Then
+            Throw New InvalidOperationException(Nota.Mensagem_Retorno)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Writes the SEFAZ's answer about a note: authorised (cStat 100) the note keeps its protocol (A) and the movement's
+    ''' fiscal document is written; any other answer is kept in the note (E) with its code and reason. True when authorised.
+    ''' </summary>
+    Private Function Gravar_Autorizacao(Nota As View_Movimento_Resumo_NFe, Resposta As Retorno_Consulta_Situacao) As Boolean
         If Resposta.cStat <> 100 Then
             Gravar_Situacao(Nota, "E", Resposta.cStat & " - " & Resposta.xMotivo)
-            Throw New InvalidOperationException(Nota.Mensagem_Retorno)
+            Return False
         End If
         Nota.Protocolo_Autorizacao = Resposta.nProt
         Gravar_Situacao(Nota, "A", Resposta.xMotivo)
         Gravar_Documento_Fiscal(Nota)
-    End Sub
+        Return True
+    End Function
 
     ''' <summary>Writes the authorised note as the movement's fiscal document (Movimento_Documentos_Fiscais) of its model.</summary>
     Private Sub Gravar_Documento_Fiscal(Nota As View_Movimento_Resumo_NFe)
@@ -608,7 +615,7 @@ Public Class Classe_Movimento_NFe
                                                         Mensagem = "Gerando a nota"
                                                         Gerar_NFe_Movimento(Identificacao)
                                                         Mensagem = "Enviando a nota"
-                                                        Gravar_Autorizacao(Linha, Retorno_Consulta_Situacao.Ler_Autorizacao(New Servico_NFe_SEFAZ().Autorizar(Linha.XML_NFe, UF_Filial(), Producao_Filial())))
+                                                        Enviar_Autorizacao(Linha)
                                                         Return Nothing
                                                     Catch ex As Exception
                                                         If Linha IsNot Nothing AndAlso Linha.Ordem <> 0 Then Gravar_Situacao(Linha, "E", ex.Message)
