@@ -34,4 +34,17 @@ Public Class NFe_Eventos_Testes
         Assert.Equal(Classe_NFe_Eventos.Condicao_Uso_Carta_Correcao, Info.Descendants(N + "xCondUso").Single().Value)
     End Sub
 
+    <Fact>
+    Public Sub Resposta_Do_Evento_Registrado_Com_cStat_135_Ou_136_Do_retEvento()
+        Dim Resposta = Function(cStat As String) New Classe_NFe_Eventos.Retorno_Evento("<retEnvEvento xmlns=""http://www.portalfiscal.inf.br/nfe""><cStat>128</cStat><retEvento><infEvento><cStat>" &
+                                                                                       cStat & "</cStat><xMotivo>Motivo</xMotivo></infEvento></retEvento></retEnvEvento>")
+        Assert.True(Resposta("135").Registrado)
+        Assert.True(Resposta("136").Registrado)
+        Assert.False(Resposta("573").Registrado)
+        Assert.Equal("Motivo", Resposta("135").Valor("xMotivo"))
+        Assert.Null(Resposta("135").Valor("nProt"))
+        ' The answer is kept as it came and read only when a field is asked.
+        Assert.Equal("sem XML", New Classe_NFe_Eventos.Retorno_Evento("sem XML").XML)
+    End Sub
+
 End Class

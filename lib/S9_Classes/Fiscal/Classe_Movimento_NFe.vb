@@ -432,13 +432,14 @@ Public Class Classe_Movimento_NFe
         Return Documento
     End Function
 
-    Private Shared Function UF_Filial() As String
+    ''' <summary>The state (UF) of the current branch, "" when there is none.</summary>
+    Friend Shared Function UF_Filial() As String
         Dim Filial = Ambiente.Filial_Atual.Instancia
         Return If(Filial Is Nothing, "", CStr(Filial.UF))
     End Function
 
     ''' <summary>Whether the current branch issues its notes in production (tpAmb 1), else in homologation.</summary>
-    Private Shared Function Producao_Filial() As Boolean
+    Friend Shared Function Producao_Filial() As Boolean
         Return CBool(Ambiente.Filial_Atual.Instancia.NFe_Producao)
     End Function
 #End Region
@@ -503,7 +504,7 @@ Public Class Classe_Movimento_NFe
             End If
             Dim Destinatario As Cli_For = Contexto.Set(Of Cli_For)().FirstOrDefault(Function(C) C.Ordem = Ordem_Cli_For)
             Dim Entrada As Boolean = Movimento.Entrada_Saida_Enum = S9_Ambiente.Enumerador.Tipos_Operacao.Entrada
-            Dim Dados = Dados_Fiscais_Itens(Contexto, Itens, Entrada, Movimento.Controlador_Operacoes.Linha.Ordem, If(Destinatario Is Nothing, CStr(Filial.UF), Destinatario.Estado))
+            Dim Dados = Dados_Fiscais_Itens(Contexto, Itens, Entrada, Movimento.Controlador_Operacoes.Linha.Ordem, If(Destinatario Is Nothing, UF_Filial(), Destinatario.Estado))
             ' A complementary note (finality 2) refers to the note of the movement it complements.
             Dim Finalidade As String = If({"2", "3", "4"}.Contains(Movimento.Linha.Finalidade), Movimento.Linha.Finalidade, "1")
             Dim Ordem_Referenciado As Integer = Movimento.Linha.Ordem_Movimento_Referenciado.GetValueOrDefault()
@@ -518,8 +519,8 @@ Public Class Classe_Movimento_NFe
                 .Data_Emissao = Date.Now
                 .Ordem_Cli_For = Ordem_Cli_For
                 .Nome_Cli_For = If(Destinatario Is Nothing, "", Destinatario.Nome)
-                Dim XML = Montar_XML_NFe(Nota, CStr(Filial.UF), CStr(Filial.CNPJ), CStr(Filial.Nome), CStr(Filial.IE), Destinatario, Itens, Natureza, CFOP,
-                                         Classe_NFe_Contingencia.Tipo_Emissao_Atual(Identificacao), New Random().Next(1, 99999999), CBool(Filial.NFe_Producao),
+                Dim XML = Montar_XML_NFe(Nota, UF_Filial(), CStr(Filial.CNPJ), CStr(Filial.Nome), CStr(Filial.IE), Destinatario, Itens, Natureza, CFOP,
+                                         Classe_NFe_Contingencia.Tipo_Emissao_Atual(Identificacao), New Random().Next(1, 99999999), Producao_Filial(),
                                          Function(I) If(Dados.ContainsKey(I), Dados(I), Nothing), Finalidade, Chave_Referenciada)
                 .XML_NFe = Assinar_XML(XML, Certificado_Filial(Contexto, Ordem_Filial)).ToString(SaveOptions.DisableFormatting)
                 .Situacao = ""

@@ -36,9 +36,8 @@ Public Class Classe_NFe_Destinadas_Consultas
                 Retorno.Mensagens.Add("Leiaute de consulta desconhecido: " & Identificador_do_Leiaute & ".")
                 Return Retorno
             End If
-            Dim Filial = Ambiente.Filial_Atual.Instancia
-            Dim UF As String = CStr(Filial.UF)
-            Dim Producao As Boolean = CBool(Filial.NFe_Producao)
+            Dim UF As String = Classe_Movimento_NFe.UF_Filial()
+            Dim Producao As Boolean = Classe_Movimento_NFe.Producao_Filial()
             Dim N As XNamespace = Classe_Movimento_NFe.Namespace_NFe
             Dim Envio = New XElement(N + "consSitNFe", New XAttribute("versao", "4.00"),
                             New XElement(N + "tpAmb", If(Producao, "1", "2")),

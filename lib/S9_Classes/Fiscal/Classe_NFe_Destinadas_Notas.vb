@@ -58,8 +58,8 @@ Public Class Classe_NFe_Destinadas_Notas
 
     Private Function Distribuicao(Pedido As XElement, Download As Classe_NFe_Destinadas_Notas) As XDocument
         Dim Filial = Ambiente.Filial_Atual.Instancia
-        Dim UF As String = CStr(Filial.UF)
-        Dim Producao As Boolean = CBool(Filial.NFe_Producao)
+        Dim UF As String = Classe_Movimento_NFe.UF_Filial()
+        Dim Producao As Boolean = Classe_Movimento_NFe.Producao_Filial()
         Dim N As XNamespace = Classe_Movimento_NFe.Namespace_NFe
         Dim Envio = New XElement(N + "distDFeInt", New XAttribute("versao", "1.01"),
                         New XElement(N + "tpAmb", If(Producao, "1", "2")),
@@ -205,20 +205,18 @@ Public Class Classe_NFe_Destinadas_Notas
     Public Async Function Enviar_Manifestacao() As Task(Of String)
         Dim Evento = Controlador_Eventos.Linha
         If Evento Is Nothing OrElse String.IsNullOrEmpty(Evento.Xml_Evento) Then Return "Gere o evento da manifestação antes de enviá-lo."
-        Dim Filial = Ambiente.Filial_Atual.Instancia
-        Dim UF As String = CStr(Filial.UF)
-        Dim Producao As Boolean = CBool(Filial.NFe_Producao)
+        Dim UF As String = Classe_Movimento_NFe.UF_Filial()
+        Dim Producao As Boolean = Classe_Movimento_NFe.Producao_Filial()
+        Dim Resposta As Classe_NFe_Eventos.Retorno_Evento
         Try
-            Evento.Xml_Retorno = Await Task.Run(Function() New Servico_NFe_SEFAZ().Enviar_Evento(Evento.Xml_Evento, UF, Producao))
+            Resposta = Await Task.Run(Function() Classe_NFe_Eventos.Enviar_Evento_SEFAZ(Evento.Xml_Evento, UF, Producao))
         Catch ex As Exception
             Return ex.Message
         End Try
-        Dim N As XNamespace = Classe_Movimento_NFe.Namespace_NFe
-        Dim Resposta = XDocument.Parse(Evento.Xml_Retorno)
-        Dim Valor = Function(Nome As String) If(Resposta.Descendants(N + "retEvento").Descendants(N + Nome).Select(Function(E) E.Value).FirstOrDefault(), "")
-        If Valor("cStat") <> "135" AndAlso Valor("cStat") <> "136" Then Return "A SEFAZ não registrou a manifestação: " & Valor("cStat") & " - " & Valor("xMotivo")
+        Evento.Xml_Retorno = Resposta.XML
+        If Not Resposta.Registrado Then Return "A SEFAZ não registrou a manifestação: " & Resposta.Valor("cStat") & " - " & Resposta.Valor("xMotivo")
         Await Task.Run(Sub() Controlador_Eventos.Gravar_Linha())
-        Return "Manifestação registrada: " & Valor("xMotivo")
+        Return "Manifestação registrada: " & Resposta.Valor("xMotivo")
     End Function
 
 End Class

@@ -79,8 +79,8 @@ Public Class Classe_NFe_Inutilizacao
     Public Sub Enviar_Inutilizacao()
         Validar(Linha)
         Dim Filial = Ambiente.Filial_Atual.Instancia
-        Dim UF As String = CStr(Filial.UF)
-        Dim Producao As Boolean = CBool(Filial.NFe_Producao)
+        Dim UF As String = Classe_Movimento_NFe.UF_Filial()
+        Dim Producao As Boolean = Classe_Movimento_NFe.Producao_Filial()
         Dim XML = Montar_XML_Inutilizacao(Linha, UF, CStr(Filial.CNPJ), Producao)
         Linha.XML = XML.ToString()
 

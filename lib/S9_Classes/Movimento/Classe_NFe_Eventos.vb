@@ -129,28 +129,62 @@ Public Class Classe_NFe_Eventos
 
     Private Sub Enviar(Tipo As Tipo_Evento, Protocolo_Autorizacao As String)
         Dim Filial = Ambiente.Filial_Atual.Instancia
-        Dim UF As String = CStr(Filial.UF)
-        Dim Producao As Boolean = CBool(Filial.NFe_Producao)
+        Dim UF As String = Classe_Movimento_NFe.UF_Filial()
+        Dim Producao As Boolean = Classe_Movimento_NFe.Producao_Filial()
         Linha.Tipo_Evento = Tipo
         Linha.XML = Montar_XML_Evento(Linha, Tipo, UF, CStr(Filial.CNPJ), Producao, Protocolo_Autorizacao, Date.Now).ToString()
 
-        Dim Resposta = XDocument.Parse(New Servico_NFe_SEFAZ().Enviar_Evento(Linha.XML, UF, Producao))
-        Dim N As XNamespace = Classe_Movimento_NFe.Namespace_NFe
-        Dim Valor = Function(Nome As String) Resposta.Descendants(N + "retEvento").Descendants(N + Nome).Select(Function(E) E.Value).FirstOrDefault()
-        Dim cStat As String = Valor("cStat")
-        If cStat <> "135" AndAlso cStat <> "136" Then
-            Throw New InvalidOperationException("A SEFAZ não registrou o evento: " & cStat & " - " & Valor("xMotivo"))
+        Dim Resposta = Enviar_Evento_SEFAZ(Linha.XML, UF, Producao)
+        If Not Resposta.Registrado Then
+            Throw New InvalidOperationException("A SEFAZ não registrou o evento: " & Resposta.Valor("cStat") & " - " & Resposta.Valor("xMotivo"))
         End If
-        Linha.Codigo_Status = cStat
-        Linha.Descricao_Status = Valor("xMotivo")
-        Linha.Protocolo_Evento = Valor("nProt")
-        Linha.Estado_Receptor = Valor("cOrgao")
+        Linha.Codigo_Status = Resposta.Valor("cStat")
+        Linha.Descricao_Status = Resposta.Valor("xMotivo")
+        Linha.Protocolo_Evento = Resposta.Valor("nProt")
+        Linha.Estado_Receptor = Resposta.Valor("cOrgao")
         Linha.xUF = UF
-        Linha.xAmbiente = If(Valor("tpAmb") = "1", "1 - Produção", "2 - Homologação")
+        Linha.xAmbiente = If(Resposta.Valor("tpAmb") = "1", "1 - Produção", "2 - Homologação")
         Dim Registro As Date
-        Linha.Data_Recebimento_Evento = If(Date.TryParse(Valor("dhRegEvento"), Registro), Registro, MSSQL_GetDate())
+        Linha.Data_Recebimento_Evento = If(Date.TryParse(Resposta.Valor("dhRegEvento"), Registro), Registro, MSSQL_GetDate())
         Gravar_Linha()
     End Sub
+
+    ''' <summary>
+    ''' Sends an event (envEvento) to the SEFAZ of the state UF, in production or homologation, and returns its answer;
+    ''' the cancellations and correction letters of the movements' notes and the manifestations of the notes received
+    ''' are sent through it.
+    ''' </summary>
+    Friend Shared Function Enviar_Evento_SEFAZ(XML_Evento As String, UF As String, Producao As Boolean) As Retorno_Evento
+        Return New Retorno_Evento(New Servico_NFe_SEFAZ().Enviar_Evento(XML_Evento, UF, Producao))
+    End Function
+
+    ''' <summary>
+    ''' The SEFAZ's answer to an event: as it came (XML) and the fields of its retEvento, read when first asked;
+    ''' Registrado when the SEFAZ registered the event (cStat 135 or 136).
+    ''' </summary>
+    Public Class Retorno_Evento
+        Private ReadOnly _Documento As Lazy(Of XDocument)
+
+        Public Sub New(Resposta As String)
+            XML = Resposta
+            _Documento = New Lazy(Of XDocument)(Function() XDocument.Parse(Resposta))
+        End Sub
+
+        Public ReadOnly Property XML As String
+
+        ''' <summary>A field of the answer's retEvento (cStat, xMotivo, nProt ...); Nothing when it has none.</summary>
+        Public Function Valor(Nome As String) As String
+            Dim N As XNamespace = Classe_Movimento_NFe.Namespace_NFe
+            Return _Documento.Value.Descendants(N + "retEvento").Descendants(N + Nome).Select(Function(E) E.Value).FirstOrDefault()
+        End Function
+
+        Public ReadOnly Property Registrado As Boolean
+            Get
+                Dim cStat As String = Valor("cStat")
+                Return cStat = "135" OrElse cStat = "136"
+            End Get
+        End Property
+    End Class
 
     ''' <summary>The event of the note (envEvento) with its detail: the justification of a cancellation or the text of a correction letter.</summary>
     Public Shared Function Montar_XML_Evento(Evento As NFe_Eventos, Tipo As Tipo_Evento, UF As String, CNPJ As String,
