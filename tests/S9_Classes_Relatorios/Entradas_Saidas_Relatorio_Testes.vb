@@ -29,4 +29,21 @@ Public Class Entradas_Saidas_Relatorio_Testes
         Assert.Equal({2}, Ordens())
     End Sub
 
+    ''' <summary>The period is compared with the date chosen: the movement's, or the day its stock was effected.</summary>
+    <Fact>
+    Public Sub Periodo_Compara_A_Data_Escolhida()
+        Dim Consulta = Function(Considerar As String) Consultas_Traduzidas_Testes.Comandos(
+            Sub()
+                Dim Relatorio As New Classe_Entradas_Saidas_Relatorio(Tipo_Relatorio_Movimento_Tipo_Movimento.Saida) With {.Considerar_Data_Saida = Considerar}
+                Relatorio.Detalhe_Filial.Desabilita_Buscas = True
+                Relatorio.Detalhe_Filial.Valor_Salvar = 3
+                Relatorio.Pesquisar_Movimento_Entrada_Saida()
+            End Sub).Single(Function(C) C.Contains("FROM [dbo].[Movimento]"))
+
+        Dim Pelo_Movimento = Consulta("Data do movimento")
+        Assert.Contains("[Extent1].[Data] >= @p__linq__", Pelo_Movimento)
+        Assert.DoesNotContain("[Data_Passou_Efetivacao_Estoque] >=", Pelo_Movimento)
+        Assert.Contains("[Extent1].[Data_Passou_Efetivacao_Estoque] >= @p__linq__", Consulta("Efetivação do estoque"))
+    End Sub
+
 End Class

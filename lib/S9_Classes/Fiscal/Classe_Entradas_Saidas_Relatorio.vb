@@ -95,7 +95,7 @@ Public Class Classe_Entradas_Saidas_Relatorio
 
     ''' <summary>The movements of the fiscal tab's choices, Documentos being their fiscal documents.</summary>
     Public Function Filtrar_Fiscais(Consulta As IQueryable(Of Movimento), Documentos As IQueryable(Of Movimento_Documentos_Fiscais)) As IQueryable(Of Movimento)
-        Dim Cupons = {"2D", "59", "65"}, Modelos_Nota = {"55", "01", "1"}
+        Dim Cupons = {Classe_Movimento_Documentos_Fiscais.Modelo_Cupom_Fiscal, "59", "65"}, Modelos_Nota = {"55", "01", "1"}
         If Cupom_Fiscal <> 0 Then
             Dim Com = Cupom_Fiscal = 1
             Consulta = Consulta.Where(Function(M) Documentos.Any(Function(D) D.Ordem_Movimento = M.Ordem AndAlso Cupons.Contains(D.Modelo) AndAlso Not D.Documento_Cancelado) = Com)
@@ -187,8 +187,12 @@ Public Class Classe_Entradas_Saidas_Relatorio
         Dim Pela_Efetivacao = If(Entradas, Considerar_Data_Entrada, Considerar_Data_Saida) = "Efetivação do estoque"
         Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Consulta = Filtrar_Fiscais(Contexto.Set(Of Movimento)().AsNoTracking(), Contexto.Set(Of Movimento_Documentos_Fiscais)()).
-                Where(Function(M) M.Entrada_Saida = Tipo AndAlso M.Ordem_Filial = Ordem_Filial AndAlso
-                                  If(Pela_Efetivacao, M.Data_Passou_Efetivacao_Estoque, M.Data) >= Inicio AndAlso If(Pela_Efetivacao, M.Data_Passou_Efetivacao_Estoque, M.Data) < Fim)
+                Where(Function(M) M.Entrada_Saida = Tipo AndAlso M.Ordem_Filial = Ordem_Filial)
+            If Pela_Efetivacao Then
+                Consulta = Consulta.Where(Function(M) M.Data_Passou_Efetivacao_Estoque >= Inicio AndAlso M.Data_Passou_Efetivacao_Estoque < Fim)
+            Else
+                Consulta = Consulta.Where(Function(M) M.Data >= Inicio AndAlso M.Data < Fim)
+            End If
             If Ordem_Cli_For <> 0 Then Consulta = Consulta.Where(Function(M) M.Ordem_Cli_For = Ordem_Cli_For)
             If Seq <> 0 Then Consulta = Consulta.Where(Function(M) M.Sequencia = Seq)
             ' The movement's operation is read from the search view (the movement's Natureza_Movimento is the addressee's kind).
@@ -204,7 +208,7 @@ Public Class Classe_Entradas_Saidas_Relatorio
                 Select(Function(M) New Linha_Entradas_Saidas_Relatorio With {
                     .Ordem_Movimento = M.Ordem, .Sequencia = M.Sequencia, .Data = M.Data, .Ordem_Cli_For = M.Ordem_Cli_For,
                     .Nome_Cli_For = Pessoas.Where(Function(C) C.Ordem = M.Ordem_Cli_For).Select(Function(C) C.Nome).FirstOrDefault(),
-                    .Natureza = Lista_Operacoes.Where(Function(O) Vistas.Any(Function(V) V.Ordem_Movimento = M.Ordem AndAlso V.Ordem_Operacao = O.Ordem)).Select(Function(O) O.Nome).FirstOrDefault(),
+                    .Natureza = Vistas.Where(Function(V) V.Ordem_Movimento = M.Ordem).Join(Lista_Operacoes, Function(V) V.Ordem_Operacao, Function(O) O.Ordem, Function(V, O) O.Nome).FirstOrDefault(),
                     .Valor_Total = M.Preco_Final_Somado}).ToList()
             If Entradas Then Return Linhas
             Select Case Ordenacao_Saida
