@@ -101,4 +101,13 @@ Public Class Classe_Imposto_Testes
         Assert.Equal(1, Classe_Classe_Imposto.Proximo_Codigo_Livre(New String() {}))
     End Sub
 
+    <Fact>
+    Public Sub Listas_De_CST_E_CSOSN_Do_ICMS_Trazem_As_Situacoes_De_Cada_Regime()
+        Dim Controlador As New Classe_Classe_Imposto_Operacao
+        Assert.Equal({"00", "10", "20", "30", "40", "41", "50", "51", "60", "70", "90"},
+                     Controlador.Controlador_Combo_View_CST_ICMS.Fornecedor_de_Dados.Select(Function(F) F.Codigo))
+        Assert.Equal({"101", "102", "103", "201", "202", "203", "300", "400", "500", "900"},
+                     Controlador.Controlador_Combo_View_Classe_Imposto_CSOSN.Fornecedor_de_Dados.Select(Function(F) F.Codigo))
+    End Sub
+
 End Class

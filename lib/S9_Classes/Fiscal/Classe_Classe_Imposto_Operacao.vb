@@ -84,11 +84,17 @@ Public Class Classe_Classe_Imposto_Operacao
 
     ''' <summary>The ICMS page's CST list: the situations of the normal regime (Combos_Classe_Imposto_ICMS_CST's codes).</summary>
     Public ReadOnly Property Controlador_Combo_View_CST_ICMS As New Fonte_Combo(Of Fonte_Dados_ICMS)(
-        Classe_Fonte_Dados_Basica(Of Fonte_Dados_ICMS).Instancia.Lista.Where(Function(F) New Combos_Classe_Imposto_ICMS_CST().Itens().Any(Function(C) C.Codigo = F.Codigo)))
+        Situacoes_ICMS(Classe_Fonte_Dados_Basica(Of Combos_Classe_Imposto_ICMS_CST).Instancia.Lista.Select(Function(C) C.Codigo)))
 
     ''' <summary>The ICMS page's CSOSN list: the situations of the Simples Nacional (Combos_Classe_Imposto_ICMS_CSOSN's codes).</summary>
     Public ReadOnly Property Controlador_Combo_View_Classe_Imposto_CSOSN As New Fonte_Combo(Of Fonte_Dados_ICMS)(
-        Classe_Fonte_Dados_Basica(Of Fonte_Dados_ICMS).Instancia.Lista.Where(Function(F) New Combos_Classe_Imposto_ICMS_CSOSN().Itens().Any(Function(C) C.Codigo = F.Codigo)))
+        Situacoes_ICMS(Classe_Fonte_Dados_Basica(Of Combos_Classe_Imposto_ICMS_CSOSN).Instancia.Lista.Select(Function(C) C.Codigo)))
+
+    ''' <summary>The ICMS situations (Fonte_Dados_ICMS) whose code is among Codigos, in their order.</summary>
+    Private Shared Function Situacoes_ICMS(Codigos As IEnumerable(Of String)) As IEnumerable(Of Fonte_Dados_ICMS)
+        Dim Lista = Codigos.ToList()
+        Return Classe_Fonte_Dados_Basica(Of Fonte_Dados_ICMS).Instancia.Lista.Where(Function(F) Lista.Contains(F.Codigo))
+    End Function
 
     ''' <summary>The PIS/COFINS pages' CST list (of products and of services).</summary>
     Public ReadOnly Property Controlador_Combo_View_CST_PIS_COFINS As New Fonte_Combo(Of Fonte_Dados_PIS_COFINS)(Classe_Fonte_Dados_Basica(Of Fonte_Dados_PIS_COFINS).Instancia.Lista)
