@@ -1,4 +1,5 @@
 Imports System.Collections.ObjectModel
+Imports System.Data.Entity
 Imports S9_Ambiente
 Imports S9_Classe_Dados
 Imports S9_Excecao.Excecoes.Validacao
@@ -46,13 +47,18 @@ Public Class Classe_Agenda
     End Sub
 
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
-        Dim Usuario = Ordem_Usuario_Atual()
-        Dim Permitidos = Contexto_Pesquisa.Set(Of View_Agenda_Funcionarios)().Where(Function(P) P.Ordem_Funcionario = Usuario).Select(Function(P) P.Ordem_Pai)
-        Dim Consulta = Contexto_Pesquisa.Set(Of Agenda)().Where(Function(A) A.Ordem_Funcionario = Usuario OrElse Permitidos.Contains(A.Ordem))
+        Dim Consulta = Visiveis(Contexto_Pesquisa)
         If _Texto <> "" Then Consulta = Consulta.Where(Function(A) A.Nome.Contains(_Texto))
         Dim Area = Controlador_Filtro_Agenda.Ordem_Area
         If Area <> 0 Then Consulta = Consulta.Where(Function(A) A.Ordem_Area = Area)
         Return Consulta.OrderBy(Function(A) A.Nome)
+    End Function
+
+    ''' <summary>The entries the user sees: their own and those whose permissions name them.</summary>
+    Private Shared Function Visiveis(Contexto As S9DbContext) As IQueryable(Of Agenda)
+        Dim Usuario = Ordem_Usuario_Atual()
+        Dim Permitidos = Contexto.Set(Of View_Agenda_Funcionarios)().Where(Function(P) P.Ordem_Funcionario = Usuario).Select(Function(P) P.Ordem_Pai)
+        Return Contexto.Set(Of Agenda)().Where(Function(A) A.Ordem_Funcionario = Usuario OrElse Permitidos.Contains(A.Ordem))
     End Function
 
     ''' <summary>Reads the entry, its area and its people to talk to.</summary>
@@ -113,11 +119,9 @@ Public Class Classe_Agenda
 
     ''' <summary>The entries the user sees (as the search) born in the month (1 to 12), by day and name: the birthdays panel's rows.</summary>
     Public Function Aniversariantes_Mes(Mes As Integer) As List(Of View_Agenda_Agenda_Contatos)
-        Dim Usuario = Ordem_Usuario_Atual()
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID, False)
-            Dim Permitidos = Contexto.Set(Of View_Agenda_Funcionarios)().Where(Function(P) P.Ordem_Funcionario = Usuario).Select(Function(P) P.Ordem_Pai)
-            Dim Lidos = Contexto.Set(Of Agenda)().AsNoTracking().
-                Where(Function(A) (A.Ordem_Funcionario = Usuario OrElse Permitidos.Contains(A.Ordem)) AndAlso A.Nascimento.HasValue AndAlso A.Nascimento.Value.Month = Mes).
+            Dim Lidos = Visiveis(Contexto).AsNoTracking().
+                Where(Function(A) A.Nascimento.HasValue AndAlso A.Nascimento.Value.Month = Mes).
                 Select(Function(A) New With {A.Ordem, A.Nome, A.Nascimento, A.Telefone}).ToList()
             Return Lidos.OrderBy(Function(A) A.Nascimento.Value.Day).ThenBy(Function(A) A.Nome).
                 Select(Function(A) New View_Agenda_Agenda_Contatos With {.Ordem = A.Ordem, .Nome = A.Nome, .Nascimento = A.Nascimento, .Telefone = A.Telefone}).ToList()
