@@ -138,7 +138,8 @@ Public Class Classe_Movimento_NFe_Exportar_XML
     ''' </summary>
     Public Shared Function Exportar_Recebidas(Notas As IEnumerable(Of NFe_Destinadas_Notas), Pasta As String, Modelo As String, F As Filtro_Exportacao, Emitente As String, Destinatario As String) As Integer
         Dim N As XNamespace = Classe_Movimento_NFe.Namespace_NFe
-        Dim Digitos = Function(Texto As String) New String(If(Texto, "").Where(AddressOf Char.IsDigit).ToArray())
+        Dim Documento_Emitente = JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(Emitente)
+        Dim Documento_Destinatario = JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(Destinatario)
         Dim Quantidade As Integer = 0
         For Each Nota In Notas.Where(Function(D) Not String.IsNullOrEmpty(D.NFe_Zip))
             Dim Texto = Classe_NFe_Destinadas_Notas.Descompactar(Nota.NFe_Zip)
@@ -153,8 +154,8 @@ Public Class Classe_Movimento_NFe_Exportar_XML
             If F.Data_Emissao_Final.HasValue AndAlso (Not Data_Lida OrElse Emissao > F.Data_Emissao_Final.Value.Date) Then Continue For
             If F.Nota_Inicial > 0 AndAlso Numero < F.Nota_Inicial Then Continue For
             If F.Nota_Final > 0 AndAlso Numero > F.Nota_Final Then Continue For
-            If Digitos(Emitente) <> "" AndAlso Digitos(Emitente) <> Valor("emit", "CNPJ") & Valor("emit", "CPF") Then Continue For
-            If Digitos(Destinatario) <> "" AndAlso Digitos(Destinatario) <> Valor("dest", "CNPJ") & Valor("dest", "CPF") Then Continue For
+            If Documento_Emitente <> "" AndAlso Documento_Emitente <> Valor("emit", "CNPJ") & Valor("emit", "CPF") Then Continue For
+            If Documento_Destinatario <> "" AndAlso Documento_Destinatario <> Valor("dest", "CNPJ") & Valor("dest", "CPF") Then Continue For
             File.WriteAllText(Path.Combine(Pasta, Nota.Chave_NFe & "-procNFe.xml"), Texto, Text.Encoding.UTF8)
             Quantidade += 1
         Next

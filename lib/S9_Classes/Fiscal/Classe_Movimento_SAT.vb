@@ -125,7 +125,8 @@ Public Class Classe_Movimento_SAT
                                             .Valor_CFe = Decimal.Parse(If(Valor(9) = "", "0", Valor(9)), Globalization.CultureInfo.InvariantCulture)}
             If Retorno_SAT.houveErro Then Throw New InvalidOperationException("O SAT não emitiu o CF-e: " & Valor(1) & " - " & Valor(3))
             Dim CFe = Text.Encoding.UTF8.GetString(Convert.FromBase64String(Valor(6)))
-            Dim No = Function(Nome As String) If(System.Xml.Linq.XDocument.Parse(CFe).Descendants().FirstOrDefault(Function(E) E.Name.LocalName = Nome)?.Value, "")
+            Dim Documento_CFe = System.Xml.Linq.XDocument.Parse(CFe)
+            Dim No = Function(Nome As String) If(Documento_CFe.Descendants().FirstOrDefault(Function(E) E.Name.LocalName = Nome)?.Value, "")
             Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
                 Contexto.Set(Of Movimento_Documentos_Fiscais)().Add(New Movimento_Documentos_Fiscais With {
                     .Ordem_Movimento = Venda.Ordem, .Modelo = "59", .Numero = No("nCFe"), .Serie = No("nserieSAT"),

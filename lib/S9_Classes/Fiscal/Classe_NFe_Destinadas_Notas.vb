@@ -114,8 +114,7 @@ Public Class Classe_NFe_Destinadas_Notas
         If Chave.Length = 44 Then
             Nota.Serie = CInt(Chave.Substring(22, 3)).ToString()
             Nota.Numero = CInt(Chave.Substring(25, 9)).ToString()
-            Nota.Abreviacao_Estado_Terceiro = {"RO", "AC", "AM", "RR", "PA", "AP", "TO", "MA", "PI", "CE", "RN", "PB", "PE", "AL", "SE", "BA", "MG", "ES", "RJ", "SP",
-                                               "PR", "SC", "RS", "MS", "MT", "GO", "DF"}.FirstOrDefault(Function(UF) Classe_Movimento_NFe.Codigo_UF(UF).ToString() = Chave.Substring(0, 2))
+            Nota.Abreviacao_Estado_Terceiro = Ambiente.Estados_Brasil.FirstOrDefault(Function(UF) Classe_Movimento_NFe.Codigo_UF(UF).ToString() = Chave.Substring(0, 2))
         End If
         Nota.ID_Terceiro = If(Valor("CNPJ"), Valor("CPF"))
         Nota.Nome_Terceiro = Valor("xNome")
