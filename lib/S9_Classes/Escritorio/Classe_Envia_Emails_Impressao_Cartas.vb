@@ -45,7 +45,7 @@ Public Class Classe_Envia_Emails_Impressao_Cartas
     ''' <summary>The printers of this computer, and the one the letters go to.</summary>
     Public ReadOnly Property Impressoras As List(Of String)
         Get
-            Return System.Drawing.Printing.PrinterSettings.InstalledPrinters.Cast(Of String)().ToList()
+            Return Classe_Configuracao_Impressoras.Impressoras_Instaladas()
         End Get
     End Property
     Public Property Impressora_Selecionada As String = ""

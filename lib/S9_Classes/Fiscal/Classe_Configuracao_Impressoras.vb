@@ -25,9 +25,14 @@ Public Class Classe_Configuracao_Impressoras
     ''' <summary>The names of the printers installed in this computer.</summary>
     Public ReadOnly Property Lista_Impressoras As List(Of String)
         Get
-            Return System.Drawing.Printing.PrinterSettings.InstalledPrinters.Cast(Of String)().ToList()
+            Return Impressoras_Instaladas()
         End Get
     End Property
+
+    ''' <summary>The names of the printers installed in this computer (the printer lists of the settings, fonts and letters).</summary>
+    Public Shared Function Impressoras_Instaladas() As List(Of String)
+        Return System.Drawing.Printing.PrinterSettings.InstalledPrinters.Cast(Of String)().ToList()
+    End Function
 
     ''' <summary>Reads the row of the computer; when it has none yet, a new row of this computer is started.</summary>
     Public Overrides Function Acha1(Condicao As Expression(Of Func(Of Configuracao_Impressoras, Boolean)), Optional Incluir As String() = Nothing, Optional Novo_Contexto As Boolean = False) As Boolean

@@ -23,7 +23,7 @@ Public Class Classe_Configuracoes_Fontes
     ''' <summary>The names of the printers installed in this computer.</summary>
     Public ReadOnly Property Lista_Impressoras As List(Of String)
         Get
-            Return System.Drawing.Printing.PrinterSettings.InstalledPrinters.Cast(Of String)().ToList()
+            Return Classe_Configuracao_Impressoras.Impressoras_Instaladas()
         End Get
     End Property
 
