@@ -1,6 +1,5 @@
 Imports System.Net
 Imports System.Net.Mail
-Imports System.Security.Cryptography
 Imports System.Text
 Imports S9_Ambiente
 Imports S9_Classe_Dados

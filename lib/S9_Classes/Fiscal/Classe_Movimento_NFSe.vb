@@ -116,7 +116,6 @@ Public Class Classe_Movimento_NFSe
     ''' <summary>Sends to the city the RPS (made again from its movement) of the selected notes not yet authorised; the failures go to Lista_Erros.</summary>
     Public Sub Enviar_NFSe_Selecionadas()
         Lista_Erros.Clear()
-        Dim Filial = Ambiente.Filial_Atual.Instancia
         For Each Nota In If(Lista_Selecionada.Count > 0, Lista_Selecionada.ToList(), If(Item_Selecionado Is Nothing, New List(Of View_Movimento_Resumo_NFSe), New List(Of View_Movimento_Resumo_NFSe) From {Item_Selecionado}))
             Mensagem = "Enviando o RPS " & Nota.Numero_RPS
             Try
@@ -130,19 +129,28 @@ Public Class Classe_Movimento_NFSe
     End Sub
 
     Private Sub Gravar_Autorizacao(Nota As View_Movimento_Resumo_NFSe, Numero As String, Codigo As String)
+        Gravar_Nota(Nota, Sub(R)
+                              R.Numero_NFSe = Numero
+                              R.Codigo_Verificacao = Codigo
+                              R.Situacao = "A"
+                          End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Applies Alterar to the note's stored row, which is saved, and then to the note itself. False, the note left as
+    ''' it is, when its row is no longer stored.
+    ''' </summary>
+    Private Function Gravar_Nota(Nota As View_Movimento_Resumo_NFSe, Alterar As Action(Of View_Movimento_Resumo_NFSe)) As Boolean
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
             Dim Ordem As Integer = Nota.Ordem
-            Dim Gravada = Contexto.Set(Of View_Movimento_Resumo_NFSe)().FirstOrDefault(Function(N) N.Ordem = Ordem)
-            If Gravada Is Nothing Then Exit Sub
-            Gravada.Numero_NFSe = Numero
-            Gravada.Codigo_Verificacao = Codigo
-            Gravada.Situacao = "A"
+            Dim Gravada = Contexto.Set(Of View_Movimento_Resumo_NFSe)().FirstOrDefault(Function(R) R.Ordem = Ordem)
+            If Gravada Is Nothing Then Return False
+            Alterar(Gravada)
             Contexto.SaveChanges()
         End Using
-        Nota.Numero_NFSe = Numero
-        Nota.Codigo_Verificacao = Codigo
-        Nota.Situacao = "A"
-    End Sub
+        Alterar(Nota)
+        Return True
+    End Function
 
     ''' <summary>Opens the authorised NFS-e of the movement at the city's portal (its Link).</summary>
     Public Sub Gerar_Danfe(Ordem_Movimento As Integer, Caminho As String)
@@ -267,17 +275,12 @@ Public Class Classe_Movimento_NFSe
         Try
             Call New Servico_NFSe_Prefeitura().Enviar_Lote_RPS(XML_Lote, Nota.Numero_RPS, If(Filial Is Nothing, "", CStr(Filial.CNPJ)))
         Catch ex As Exception
-            Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
-                Dim Ordem As Integer = Nota.Ordem
-                Dim Gravada = Contexto.Set(Of View_Movimento_Resumo_NFSe)().FirstOrDefault(Function(R) R.Ordem = Ordem)
-                If Gravada IsNot Nothing Then
-                    Gravada.Situacao = "E"
-                    Gravada.Mensagem_Retorno = ex.Message
-                    Contexto.SaveChanges()
-                End If
-            End Using
-            Nota.Situacao = "E"
-            Nota.Mensagem_Retorno = ex.Message
+            Dim Recusada As Action(Of View_Movimento_Resumo_NFSe) = Sub(R)
+                                                                       R.Situacao = "E"
+                                                                       R.Mensagem_Retorno = ex.Message
+                                                                   End Sub
+            ' The refusal is shown in the note even when its row is no longer stored.
+            If Not Gravar_Nota(Nota, Recusada) Then Recusada(Nota)
             Throw
         End Try
     End Sub
