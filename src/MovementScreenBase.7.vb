@@ -431,7 +431,7 @@ Partial Public MustInherit Class MovementScreenBase
 
         AddHandler _Tela_Envio_NFe.Fechou_tela, AddressOf FocusActiveTabIfAvailable
 
-        Grava_Log_V2(Log.Enum.Acao_INTERMEDIARIO.Operacionais, "Enviou NFe. Número: " & Me.Controlador_Movimento.Controlador_Movimento_NFe.Linha.Numero, True, True)
+        Grava_Log_V2(Log.Enum.Acao_INTERMEDIARIO.Operacionais, "Enviou NFe. Número: " & Me.Controlador_Movimento.Controlador_Movimento_NFe.Linha?.Numero, True, True)
 
         ' ShowDialog blocks, so the observations window is closed before the send screen appears.
         If Me.Controlador_Movimento.Controlador_Operacoes.Linha.Mostrar_Tela_NF Then
@@ -527,7 +527,7 @@ Partial Public MustInherit Class MovementScreenBase
 
                     Modulo_Animacoes.Exibir_Tela(_tela, Me.Tela_Raiz, Me.Tela_Em_Si, True, 300, 0, True, AddressOf QueryReceiptAuthorizationDefault, Nothing, True, Nothing)
 
-                    Grava_Log_V2(Log.Enum.Acao_INTERMEDIARIO.Operacionais, "Buscou NFe. Número: " & Me.Controlador_Movimento.Controlador_Movimento_NFe.Linha.Numero, True, True)
+                    Grava_Log_V2(Log.Enum.Acao_INTERMEDIARIO.Operacionais, "Buscou NFe. Número: " & Me.Controlador_Movimento.Controlador_Movimento_NFe.Linha?.Numero, True, True)
                 End If
 
             End If

@@ -63,7 +63,7 @@ Partial Public MustInherit Class MovementScreenBase
 
             Exibir_Tela(Tela_Cancelar_Nfe, Tela_Raiz, Tela_Em_Si, True, 300, 0, True, AddressOf FindNfeDefault)
             Grava_Log_V2(S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.IMPRESSAO_VISUALIZACAO,
-                         "Cancelou NFe. Número: " & CType(Controlador_Movimento.Controlador_Movimento_NFe, S9_Classes.Classe_Movimento_NFe).Linha.Numero)
+                         "Cancelou NFe. Número: " & CType(Controlador_Movimento.Controlador_Movimento_NFe, S9_Classes.Classe_Movimento_NFe).Linha?.Numero)
         Catch ex As Exception
             Me.Exibir_Dialogo("Atenção", ex.Message)
         End Try
@@ -135,7 +135,7 @@ Partial Public MustInherit Class MovementScreenBase
 
             Exibir_Tela(Tela_Correcao, Tela_Raiz, Tela_Em_Si, True, 300, 0)
             Grava_Log_V2(S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.IMPRESSAO_VISUALIZACAO,
-                         "Abriu a tela Carta de Correção NFe. Número: " & CType(Controlador_Movimento.Controlador_Movimento_NFe, S9_Classes.Classe_Movimento_NFe).Linha.Numero)
+                         "Abriu a tela Carta de Correção NFe. Número: " & CType(Controlador_Movimento.Controlador_Movimento_NFe, S9_Classes.Classe_Movimento_NFe).Linha?.Numero)
 
         Catch ex As Exception
             ' The inner exception's text is preferred when present, because a wrapping exception
