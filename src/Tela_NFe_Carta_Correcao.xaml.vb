@@ -110,6 +110,7 @@ Public Class Tela_NFe_Carta_Correcao
         ' characters, or the SEFAZ's refusal, is shown as the cancellation screen shows its errors.
         Try
             Await Task.Run(Sub() Controlador.Enviar_Carta_Correcao_NFe())
+            Mostrar_Campos()
             Grava_Log("Carta de correção da NFe Chave '" & Controlador.Linha.Chave_NFe & "' enviada", S9_Utilitarios_Dados.Funcoes_Util_Dados.Tipo_Log.Saida_Item)
         Catch ex As Exception
             Dim Controle_Foco_Erro As Control = Nothing
@@ -155,6 +156,7 @@ Public Class Tela_NFe_Carta_Correcao
             ' Clear the previous letter before enabling Enviar so the next send replaces it
             ' instead of resending old data.
             _Controlador_Movimento.Controlador_Documentos_Fiscais.Controlador_NFe_Eventos.Limpar_Dados_Para_Nova_Carta_Correcao()
+            Mostrar_Campos()
             B_Enviar_Carta.IsEnabled = True
         End If
         ' Focus returns here whichever button was chosen.
@@ -170,7 +172,21 @@ Public Class Tela_NFe_Carta_Correcao
     ''' Focus has to enter the control so keyboard events reach the KeyDown handler.
     ''' </summary>
     Private Sub Tela_NFe_Carta_Correcao_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+        Mostrar_Campos()
         MoveFocus(New TraversalRequest(FocusNavigationDirection.Next))
+    End Sub
+
+    ''' <summary>
+    ''' The correction box shows the letter; Enviar while the letter is not yet registered, Ver XML, Nova Carta and
+    ''' Imprimir once it is.
+    ''' </summary>
+    Private Sub Mostrar_Campos()
+        Dim Enviada = Controlador.Linha IsNot Nothing AndAlso Not String.IsNullOrEmpty(Controlador.Linha.Protocolo_Evento)
+        Correcao.Visibility = Visibility.Visible
+        B_Enviar_Carta.Visibility = If(Enviada, Visibility.Hidden, Visibility.Visible)
+        For Each Botao In {B_XML, B_Nova_Carta, B_Imprimir}
+            Botao.Visibility = If(Enviada, Visibility.Visible, Visibility.Hidden)
+        Next
     End Sub
 
 #End Region
