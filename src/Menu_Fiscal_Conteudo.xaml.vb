@@ -38,13 +38,17 @@ Partial Public Class Menu_Fiscal_Conteudo
 
                 ' Passing EMITINDO_LX lets the X reading run while that state is current, without
                 ' requiring the printer to be idle.
-                Await Menu_Fiscal_Executar_Com_ECF(Function() As Tasks.Task
-                                                       ' Task.Run keeps the printer command off the UI
-                                                       ' thread, and any exception it throws comes back
-                                                       ' through this Await.
-                                                       Return Tasks.Task.Run(Sub() Classe_Fiscal_Menu_Fiscal.Leitura_X())
-                                                   End Function,
-                                                   Enumerador.Estados.EMITINDO_LX)
+                Try
+                    Await Menu_Fiscal_Executar_Com_ECF(Function() As Tasks.Task
+                                                           ' Task.Run keeps the printer command off the UI
+                                                           ' thread, and any exception it throws comes back
+                                                           ' through this Await.
+                                                           Return Tasks.Task.Run(Sub() Classe_Fiscal_Menu_Fiscal.Leitura_X())
+                                                       End Function,
+                                                       Enumerador.Estados.EMITINDO_LX)
+                Catch ex As Exception
+                    Dialogo_Modal.Mostrar("Menu Fiscal", ex.Message, Nothing, Nothing, Nothing, False, "OK", Tamanhos_Dialogo_Modal.Pequeno)
+                End Try
 
             Case Menu_Fiscal_LMF
                 ' The screen is built only after the checks pass, because it is passed as a Func

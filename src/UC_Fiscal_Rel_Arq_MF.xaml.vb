@@ -74,7 +74,11 @@ Public Class UC_Fiscal_Rel_Arq_MF
 
         ' The export runs on the thread pool so the UI stays responsive. This method returns
         ' before the export ends.
-        Await Task.Run(AddressOf GerarPeloControlador)
+        Try
+            Await Task.Run(AddressOf GerarPeloControlador)
+        Catch ex As Exception
+            S9_Funcoes.Dialogo_Modal.Mostrar("Atenção", ex.Message, B_Gerar, Nothing, Nothing, False, "OK", S9_Funcoes.Tamanhos_Dialogo_Modal.Pequeno)
+        End Try
 
     End Sub
 

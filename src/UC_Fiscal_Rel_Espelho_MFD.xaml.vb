@@ -27,7 +27,11 @@ Public Class UC_Fiscal_Rel_Espelho_MFD
     ''' </summary>
     Private Async Sub B_Gerar_Click(sender As Object, e As RoutedEventArgs) Handles B_Gerar.Click
 
-        Await Task.Run(AddressOf GerarPeloControlador)
+        Try
+            Await Task.Run(AddressOf GerarPeloControlador)
+        Catch ex As Exception
+            S9_Funcoes.Dialogo_Modal.Mostrar("Atenção", ex.Message, B_Gerar, Nothing, Nothing, False, "OK", S9_Funcoes.Tamanhos_Dialogo_Modal.Pequeno)
+        End Try
 
     End Sub
 

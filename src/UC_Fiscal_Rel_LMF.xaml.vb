@@ -22,7 +22,11 @@ Public Class UC_Fiscal_Rel_LMF
 
         ' Gerar runs off the UI thread so the screen stays responsive; the await resumes on the UI
         ' thread, where calling Focus is allowed.
-        Await Task.Run(Sub() Controlador.Gerar())
+        Try
+            Await Task.Run(Sub() Controlador.Gerar())
+        Catch ex As Exception
+            S9_Funcoes.Dialogo_Modal.Mostrar("Atenção", ex.Message, B_Gerar, Nothing, Nothing, False, "OK", S9_Funcoes.Tamanhos_Dialogo_Modal.Pequeno)
+        End Try
         Foco_Inicial.Focus()
 
     End Sub
