@@ -216,6 +216,11 @@ Public Class ConsumptionItemsScreen
     End Sub
 
     Private Sub Button_Adicionar_Item_Click(sender As Object, e As RoutedEventArgs) Handles Button_Adicionar_Item.Click
+        ' The items are written at once under the bill, which must be written first.
+        If Controlador.Linha.Ordem = 0 Then
+            S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Adicionar", "Grave a conta antes de adicionar itens.", tamanho_modal:=Tamanhos_Dialogo_Modal.Pequeno, elemento_focar:=Button_Adicionar_Item)
+            Exit Sub
+        End If
         Controlador.Controlador_Itens.Nova_Linha(Controlador.Linha.Ordem)
         Inicia_Tela_Contas_Consumo_Itens(False)
     End Sub
@@ -258,13 +263,20 @@ Public Class ConsumptionItemsScreen
     '''
     <DebuggerStepThrough()>
     Private Async Sub Remover_Itens(Itens As IEnumerable(Of Contas_Consumo_Itens))
-        Dim _Classe_Contas_Consumo As New Classe_Contas_Consumo
-        Await Task.Factory.StartNew(Sub()
-                                        For Each _Item As Contas_Consumo_Itens In Itens
-                                            _Classe_Contas_Consumo.Contexto.Contas_Consumo_Itens.Remove(_Item)
-                                            _Classe_Contas_Consumo.Contexto.SaveChanges()
-                                        Next
-                                    End Sub)
+        ' The items are removed through the context that read them (the items' list), then the list is read again.
+        Dim Contexto = Controlador.Controlador_Itens.Contexto_Lista
+        Dim Removidos = Itens.ToList()
+        Try
+            Await Task.Factory.StartNew(Sub()
+                                            For Each _Item As Contas_Consumo_Itens In Removidos
+                                                Contexto.Contas_Consumo_Itens.Remove(_Item)
+                                                Contexto.SaveChanges()
+                                            Next
+                                        End Sub)
+        Catch ex As Exception
+            S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Remover", ex.Message, tamanho_modal:=Tamanhos_Dialogo_Modal.Pequeno, elemento_focar:=Button_Remover_Item)
+        End Try
+        Controlador.Controlador_Itens.Carregar(Controlador.Linha.Ordem)
     End Sub
 
     Private Sub _Pesquisa_Fornecedor_Terminou_Pesquisa(Cancelado As Boolean, Entidade_Selecionada As Cli_For) Handles _Pesquisa_Fornecedor.Terminou_Pesquisa
