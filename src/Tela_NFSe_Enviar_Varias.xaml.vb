@@ -173,7 +173,7 @@ Partial Public Class Tela_NFSe_Enviar_Varias
 
     Private Sub Dialogo_Imprimir_Autorizadas(sender As Object, e As Dialogo_Concluido_EventArgs) Handles _Dialogo_Imprimir_Autorizadas.Dialogo_Concluido
         If _Dialogo_Imprimir_Autorizadas.Botao_Selecionado = "Não" Then Exit Sub
-
+        Imprimir_Autorizadas()
     End Sub
 
     Private Sub Exibir_Dialogo_Imprimir_Notas_Autorizadas()
@@ -513,13 +513,35 @@ Partial Public Class Tela_NFSe_Enviar_Varias
     End Sub
 
     Private Async Sub B_Retorno_Click(sender As Object, e As RoutedEventArgs) Handles B_Retorno.Click
-        Controlador.Retorno()
+        Try
+            Controlador.Retorno()
+            Exibir_Dialogo("Atenção", If(Controlador.Lista_Erros.Count = 0, "Retorno consultado.", String.Join(vbNewLine, Controlador.Lista_Erros)), B_Retorno)
+        Catch ex As Exception
+            Exibir_Dialogo("Atenção", ex.Message, B_Retorno)
+        End Try
     End Sub
 
     Private Sub B_Imprimir_Click(sender As Object, e As RoutedEventArgs) Handles B_Imprimir.Click
         ' Prints only the current item, not the whole selection, and needs Item_Selecionado to be
         ' set by a selected row or the e-mail flow.
-        Controlador.Gerar_Danfe(Controlador.Item_Selecionado.Ordem_Movimento, "")
+        Try
+            If Controlador.Item_Selecionado Is Nothing Then Throw New Exception("Selecione uma NFS-e.")
+            Controlador.Gerar_Danfe(Controlador.Item_Selecionado.Ordem_Movimento, "")
+        Catch ex As Exception
+            Exibir_Dialogo("Atenção", ex.Message, B_Imprimir)
+        End Try
+    End Sub
+
+    ''' <summary>Opens each authorised note of the selection (or the current one) at the city's portal.</summary>
+    Private Sub Imprimir_Autorizadas()
+        Dim Notas = If(Controlador.Lista_Selecionada.Count > 0, Controlador.Lista_Selecionada.ToList(), {Controlador.Item_Selecionado}.Where(Function(N) N IsNot Nothing).ToList())
+        Try
+            For Each Nota In Notas.Where(Function(N) N.Situacao = "A")
+                Controlador.Gerar_Danfe(Nota.Ordem_Movimento, "")
+            Next
+        Catch ex As Exception
+            Exibir_Dialogo("Atenção", ex.Message, Button_Pesquisar)
+        End Try
     End Sub
 
 #End Region

@@ -6,7 +6,7 @@ Imports S9_Classe_Dados
 ''' The NFS-e (service invoices) of the movements (table View_Movimento_Resumo_NFSe): the search of the notes of a
 ''' period and customer, the notes selected on the screen, the RPS of a movement made from its services and sent to
 ''' the city (Gerar_RPS_Movimento, Enviar_NFSe_Movimento), the query of the city's answer to the RPS sent
-''' (Servico_NFSe_Prefeitura; the number and verification code written once authorised) and the opening of an authorised
+''' (Servico_NFSe_Prefeitura; the number, verification code and link written once authorised) and the opening of an authorised
 ''' NFS-e at the city's portal.
 ''' </summary>
 Public Class Classe_Movimento_NFSe
@@ -105,7 +105,9 @@ Public Class Classe_Movimento_NFSe
                 Dim InfNfse = Resposta.Descendants().FirstOrDefault(Function(E) E.Name.LocalName = "InfNfse")
                 If InfNfse Is Nothing Then Throw New InvalidOperationException("A prefeitura ainda não autorizou o RPS.")
                 Dim Valor = Function(Nome As String) If(InfNfse.Elements().FirstOrDefault(Function(E) E.Name.LocalName = Nome)?.Value, "")
-                Gravar_Autorizacao(Nota, Valor("Numero"), Valor("CodigoVerificacao"))
+                ' The note's address at the city's portal, as the city gives it (its own field, else in the other information).
+                Dim Link = {"UrlNfse", "LinkNota", "OutrasInformacoes"}.Select(Valor).FirstOrDefault(Function(V) V.StartsWith("http"))
+                Gravar_Autorizacao(Nota, Valor("Numero"), Valor("CodigoVerificacao"), Link)
             Catch ex As Exception
                 Lista_Erros.Add("RPS " & Nota.Numero_RPS & ": " & ex.Message)
             End Try
@@ -128,10 +130,11 @@ Public Class Classe_Movimento_NFSe
         Mensagem = ""
     End Sub
 
-    Private Sub Gravar_Autorizacao(Nota As View_Movimento_Resumo_NFSe, Numero As String, Codigo As String)
+    Private Sub Gravar_Autorizacao(Nota As View_Movimento_Resumo_NFSe, Numero As String, Codigo As String, Link As String)
         Gravar_Nota(Nota, Sub(R)
                               R.Numero_NFSe = Numero
                               R.Codigo_Verificacao = Codigo
+                              R.Link = Link
                               R.Situacao = "A"
                           End Sub)
     End Sub
