@@ -16,7 +16,10 @@ Partial Public Class Tela_NFe_Complementar_Enviar_Varias
 
     Private Overloads Async Function Exportar_E_Enviar(ByVal SomenteExportar As Boolean) As System.Threading.Tasks.Task
         If DataGrid_NFe.SelectedItems.Count > 0 Then
-            Await DirectCast(Controlador, Classe_Movimento_NFe).Enviar_NFe_Selecionadas(SomenteExportar, Nothing)
+            ' The export writes the notes' XML into the folder the user chooses.
+            Dim Pasta As String = If(SomenteExportar, Classe_Movimento_NFe.Escolher_Pasta("Pasta onde gravar o XML das NF-e"), Nothing)
+            If SomenteExportar AndAlso Pasta = "" Then Exit Function
+            Await DirectCast(Controlador, Classe_Movimento_NFe).Enviar_NFe_Selecionadas(SomenteExportar, Pasta)
 
             ' The log is written only after sending or exporting finishes. It is not written if
             ' that call throws.

@@ -252,10 +252,8 @@ Public Class Tela_NFe_Enviar_Varias
             ' The export writes the notes' XML into the folder the user chooses.
             Dim Pasta As String = Nothing
             If Somente_Exportar AndAlso Not Controlador.Item_Selecionado.Marcada_Visualizacao Then
-                Using Dialogo_Pasta As New System.Windows.Forms.FolderBrowserDialog With {.Description = "Pasta onde gravar o XML das NF-e"}
-                    If Dialogo_Pasta.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
-                    Pasta = Dialogo_Pasta.SelectedPath
-                End Using
+                Pasta = Classe_Movimento_NFe.Escolher_Pasta("Pasta onde gravar o XML das NF-e")
+                If Pasta = "" Then Exit Sub
             End If
 
             ' The send screen shows the sending of the selected notes, which starts as it is shown.

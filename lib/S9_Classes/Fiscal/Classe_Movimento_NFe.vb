@@ -672,15 +672,18 @@ Public Class Classe_Movimento_NFe
         End Select
         If String.IsNullOrEmpty(Conteudo) Then Throw New S9_Excecao.Excecoes.NFe.Sem_XML_Para_Deserializar()
 
-        If String.IsNullOrEmpty(Pasta) Then
-            Using Dialogo As New System.Windows.Forms.FolderBrowserDialog With {.Description = "Pasta onde gravar o XML"}
-                If Dialogo.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Return ""
-                Pasta = Dialogo.SelectedPath
-            End Using
-        End If
+        If String.IsNullOrEmpty(Pasta) Then Pasta = Escolher_Pasta("Pasta onde gravar o XML")
+        If Pasta = "" Then Return ""
         Dim Arquivo As String = Path.Combine(Pasta, Nota.Chave_Acesso & Sufixo)
         File.WriteAllText(Arquivo, Conteudo, Text.Encoding.UTF8)
         Return Arquivo
+    End Function
+
+    ''' <summary>The folder the user chooses to write XML files in; "" when he gives up.</summary>
+    Public Shared Function Escolher_Pasta(Descricao As String) As String
+        Using Dialogo As New System.Windows.Forms.FolderBrowserDialog With {.Description = Descricao}
+            Return If(Dialogo.ShowDialog() = System.Windows.Forms.DialogResult.OK, Dialogo.SelectedPath, "")
+        End Using
     End Function
 
     ''' <summary>

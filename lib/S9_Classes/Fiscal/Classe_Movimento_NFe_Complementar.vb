@@ -65,9 +65,9 @@ Public Class Classe_Movimento_NFe_Complementar
     End Class
 
     ''' <summary>
-    ''' Fills the new note from the origin movement: its customer or supplier, branch, kind of operation and model,
-    ''' the reference to it and finality 2, and a copy of each of its items with prices, discounts and tax values at
-    ''' zero (the percentages, codes and CFOP stay).
+    ''' Fills the new note from the origin movement: its customer or supplier, branch, operation (the note's nature of
+    ''' operation) and its kind, model, the reference to it and finality 2, and a copy of each of its items with prices,
+    ''' discounts and tax values at zero (the percentages, codes and CFOP stay).
     ''' </summary>
     Public Sub Iniciar_Movimentacao_Nota_Complementar(Origem As Classe_Movimento)
         If Origem Is Nothing OrElse Origem.Linha Is Nothing OrElse Origem.Linha.Ordem = 0 Then
@@ -85,6 +85,7 @@ Public Class Classe_Movimento_NFe_Complementar
             .Natureza_Movimento = Origem.Linha.Natureza_Movimento
             .CRT = Origem.Linha.CRT
         End With
+        Controlador_Operacoes.Linha = Origem.Controlador_Operacoes.Linha
         Controlador_Itens.Inicia_Lista_Editavel()
         For Each Item In Origem.Controlador_Itens.Lista_Sem_Excluidos
             Dim Novo = Copia_Item(Item)
