@@ -7,6 +7,29 @@ Imports Xunit
 
 Public Class NFe_Testes
 
+    ''' <summary>A self-signed test certificate with its private key (password "teste").</summary>
+    Friend Shared Function Certificado_Teste() As Security.Cryptography.X509Certificates.X509Certificate2
+        Return New Security.Cryptography.X509Certificates.X509Certificate2(Convert.FromBase64String(
+                                   "MIIGAQIBAzCCBccGCSqGSIb3DQEHAaCCBbgEggW0MIIFsDCCAq8GCSqGSIb3DQEHBqCCAqAwggKcAgEAMIIClQYJKoZIhvcNAQcBMBwGCiqGSIb3DQEMAQMwDgQIKr3qlgND1Q4CAggA" &
+                                   "gIICaOmFdai4FOD+AYqwPw0w9IcIgZM7ymL/X5Ai9ZavIhU/0xq1KO46TGqf/hVmR/QyjdSPEJFAucQtK5m9+fFkmJJnls0UntSsjm+IuN5BC0sGQn6PLjNrssW3gPdQnn0HA9J4p6va" &
+                                   "mFVugtQVETVZDBLHGTarGYxILzJjdkOsb0BeipHr+ouNsjLJ66iI15V0Rpk1b4odFryVZDGzBrvzD/8BFQ2RxOzIkSM9JhTUR1truuNBL6/qohe3ItLaRbKuUlmz4NgHEmlTJ2Ptlck3" &
+                                   "/esT8rkXl1xWf006ii/u5z6zaPaSuZCDQjEBlsD01FGwcIn7TfqRwxhTVeKJNvS9i2tNBXLcTKYVMlk4ON3ocla7hTPEWR58Q5t16Q38FXnMaT5kIE7J9lZlrkc/T551KPg4RUYQVgcq" &
+                                   "fplW5qlSK7AonbMBiuX32LSUDbdNoUHbDADQxstDLPlPkFdl57M2CuoaSBpFsPs1tcQg0M/T5i9eJi1SXJFSQt/BJeRy1YwXTL7vGgOBdJBiT/BVhrzMGFHqHlg8c0eS3ru0JvoMfoQN" &
+                                   "gBKIhpv59L4zEFbbj3l+QdlHjCBrppNqdKyJwLacWHq3nKgF2mrzj0d89ll0BSqts/7drvst0KjsTKlPxVTXz1bnI/UVJ3uAo1ngUM5ErkK6hK1GuWoc9KAB8c/IYxse3BKhOJ3w3buq" &
+                                   "/okUngBwsEbtMDkgM4JlNqxefRsiWWR7rUqY6RxQcL176bZv63XdVJ9Cw512Sy9cbTunc+go2j//VxyPn/JjyDQUpvYkZee0L7T5R6KdctfrRtMKOAES3hdGqWOW77AwggL5BgkqhkiG" &
+                                   "9w0BBwGgggLqBIIC5jCCAuIwggLeBgsqhkiG9w0BDAoBAqCCAqYwggKiMBwGCiqGSIb3DQEMAQMwDgQIL2LbCSHMwDoCAggABIICgKUQPhU0r7sj+Tqh0KXNZ04UvFl2dUwdxfJgdcpC" &
+                                   "eSZg+Cg6bwDR7XQoiB5rZVeh6Vuwmw+7KHeDSLoYjwhMHOIB1/+kkdwwk/qWFqcatC7xs/cW+Z43tXRmUBeh+uljRKtVGJIZB9xuSdnpZbw1iSLDYh9nTKLwulDX5mCXdZrPHOo3ocRh" &
+                                   "bNOpsBmHjvJ/y/K1mqmzc0xsB4STTNxvQ8k79Lxc9nIEQ6SqG/jNGnw9zsb/WG6A39m5HfkNrJuhLqBnylnkqaVWk1KfhWrS/X6izFXe1R1Z2YowBOR5IYV7B65o07ak//BxflSxZiar" &
+                                   "Rbh567TX1CjUdBgHzf346ONqpCP6ttRJ7aB3Gvys/NnEGe33CeKycKktQMkaZ7ivazAy4YY2OwIhkverqprgkmcUsfNSEcOPDDdSqAt5cdOTXXKbTNmNZPmIAMVaPinO5Q5tRDX7LBUD" &
+                                   "aXXbG8DKBCExlyz34cAxRGpYo71j4rqmu55iGY/fkjzIELOQvcWFTi/8l2lA+u4u4oNw8lRD7BXL9ln/RXdRAemwDEVxNmgr+GzHLEY18dRXDwXdzz7d8xtmS2CM7Rdbi02LU35NCL3w" &
+                                   "NlDb7mmNKY4UloxRGw9rVtZng58Nwze65J9s2t0xH2+6Njw+lFb04C4GjfLUsJleJzkhTDklgWlq4NtaiTwqjqy7RiA52yI/Q1iIw2nPE47ecMxxm41rMqbeum4GkyPMT+DeeQWkjyeN" &
+                                   "Y7mu/tK+v9L5qlNmwfD+aq17kKTwGdbr4/VsSw9pvawfBstJuIWEqI1fvRl1DTE8oivLyVeBJ/LyldbC1o4tZEBK8JMXDegkFg+13aFKsslzi3cXAw0xJTAjBgkqhkiG9w0BCRUxFgQU" &
+                                   "09SEXy5ci0R33DOcHrG443gxth4wMTAhMAkGBSsOAwIaBQAEFFgywtjrYaJHBwmsni3gAR+UeylZBAgqeeB50kTtIQICCAA="), "teste")
+    End Function
+
+    ''' <summary>Each item with its NCM.</summary>
+    Private Shared ReadOnly Com_NCM As Func(Of View_Movimento_Prod_Serv, Dados_Fiscais_Item) = Function(I) New Dados_Fiscais_Item With {.NCM = "96081000"}
+
     <Fact>
     Public Sub Chave_De_Acesso_Tem_Digito_Modulo_11()
         ' The example of the NF-e manual.
@@ -25,7 +48,7 @@ Public Class NFe_Testes
         Dim Itens = {New View_Movimento_Prod_Serv With {.Codigo = "A1", .Nome = "Caneta", .Quantidade = 3, .Preco_Unitario = 2.5D},
                      New View_Movimento_Prod_Serv With {.Codigo = "B2", .Nome = "Caderno", .Quantidade = 2, .Preco_Unitario = 10D, .Desconto_Percentual = 10, .Desconto_Valor = 2D}}
         Dim XML = Montar_XML_NFe(Nota, "RJ", "12345678000195", "Loja", "123", New Cli_For With {.CPF = "123.456.789-09"}, Itens,
-                                 "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, False)
+                                 "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, False, Com_NCM)
         Dim N As XNamespace = Namespace_NFe
         Dim Valor = Function(Nome As String) XML.Descendants(N + Nome).First().Value
 
@@ -51,7 +74,7 @@ Public Class NFe_Testes
         Item.Preco_Unitario = 25000D
         Item.Desconto_Valor = 7.77D
         Dim Nota As New View_Movimento_Resumo_NFe With {.Modelo = "55", .Serie = "1", .Numero = 11, .Tipo_Movimento = "S", .Data_Emissao = New Date(2024, 5, 2)}
-        Dim XML = Montar_XML_NFe(Nota, "SP", "12345678000195", "Loja", "", Nothing, {Item.Linha_Banco_Dados}, "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, False)
+        Dim XML = Montar_XML_NFe(Nota, "SP", "12345678000195", "Loja", "", Nothing, {Item.Linha_Banco_Dados}, "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, False, Com_NCM)
         Dim N As XNamespace = Namespace_NFe
         Assert.Equal("7.77", XML.Descendants(N + "prod").Elements(N + "vDesc").First().Value)
         Assert.Equal(Item.Preco_Total_Com_Desconto, Nota.Valor_Total)
@@ -63,7 +86,7 @@ Public Class NFe_Testes
         Dim Itens = {New View_Movimento_Prod_Serv With {.Codigo = "A1", .Quantidade = 1, .Preco_Unitario = 5D, .Codigo_CFOP_Prod_NF = "5102"},
                      New View_Movimento_Prod_Serv With {.Codigo = "B2", .Quantidade = 1, .Preco_Unitario = 8D, .Codigo_CFOP_Prod_NF = "5405"},
                      New View_Movimento_Prod_Serv With {.Codigo = "C3", .Quantidade = 1, .Preco_Unitario = 2D}}
-        Dim XML = Montar_XML_NFe(Nota, "SP", "12345678000195", "Loja", "", Nothing, Itens, "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, False)
+        Dim XML = Montar_XML_NFe(Nota, "SP", "12345678000195", "Loja", "", Nothing, Itens, "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, False, Com_NCM)
         Dim N As XNamespace = Namespace_NFe
         Assert.Equal({"5102", "5405", "5102"}, XML.Descendants(N + "prod").Select(Function(P) P.Element(N + "CFOP").Value))
     End Sub
@@ -77,7 +100,7 @@ Public Class NFe_Testes
         ' The PIS/COFINS CST the item lacks and the rates come from its tax class.
         Dim Classe As New View_Classe_Imposto_Operacao With {.PIS_COFINS_CST = "01", .PIS_Percentual_Norm = 1.65D, .COFINS_Percentual_Norm = 7.6D, .IPI_Percentual = 10D}
         Dim XML = Montar_XML_NFe(Nota, "SP", "12345678000195", "Loja", "", Nothing, {Item, Sem_Imposto}, "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, False,
-                                 Function(I) If(I Is Item, New Dados_Fiscais_Item With {.NCM = "61091000", .Unidade = "PC", .Classe_Imposto = Classe}, Nothing))
+                                 Function(I) If(I Is Item, New Dados_Fiscais_Item With {.NCM = "61091000", .Unidade = "PC", .Classe_Imposto = Classe}, Com_NCM(I)))
         Dim N As XNamespace = Namespace_NFe
         Dim Det = XML.Descendants(N + "det").First()
         Assert.Equal({"61091000", "PC"}, {Det.Descendants(N + "NCM").First().Value, Det.Descendants(N + "uCom").First().Value})
@@ -92,11 +115,63 @@ Public Class NFe_Testes
     End Sub
 
     <Fact>
+    Public Sub XML_Da_Nota_Leva_Emitente_Destinatario_Saida_Contingencia_Frete_E_Pagamentos()
+        Dim Nota As New View_Movimento_Resumo_NFe With {.Modelo = "55", .Serie = "1", .Numero = 17, .Tipo_Movimento = "S", .Data_Emissao = New Date(2024, 5, 2, 10, 0, 0)}
+        Dim Itens = {New View_Movimento_Prod_Serv With {.Codigo = "A1", .Quantidade = 2, .Preco_Unitario = 10D, .Frete_Valor = 3D, .Despesa_Acessoria = 1.5D},
+                     New View_Movimento_Prod_Serv With {.Codigo = "B2", .Quantidade = 1, .Preco_Unitario = 5D, .Frete_Valor = 2D}}
+        ' A taxpayer company of another state, whose IE is kept as its RG.
+        Dim Cliente As New Cli_For With {.CNPJ = "11.222.333/0001-81", .Fisica_Juridica = "J", .Fisica_Juridica_Tipo = "C", .RG = "110.042.490.114", .Estado = "RJ",
+                                         .Endereco = "Rua B", .Bairro = "Centro", .Cidade = "Rio de Janeiro"}
+        Dim Dados As New Dados_Nota With {.Emitente = New Filiais With {.Endereco = "Rua A", .Numero = "1", .Bairro = "Sé", .Cidade = "São Paulo", .CEP = "01001-000", .CRT = 1},
+                                          .Municipio_Emitente = "3550308", .Municipio_Destinatario = "3304557", .Saida = New Date(2024, 5, 2, 14, 30, 0),
+                                          .Contingencia = New NFe_Contingencia With {.Data = New Date(2024, 5, 2, 9, 0, 0), .Justificativa = "SEFAZ fora do ar desde cedo"},
+                                          .Pagamentos = {New KeyValuePair(Of String, Decimal)("01", 20D), New KeyValuePair(Of String, Decimal)("03", 11.5D)}.ToList()}
+        Dim XML = Montar_XML_NFe(Nota, "SP", "12345678000195", "Loja", "123", Cliente, Itens, "Venda", "6102", NFe_Tipo_Emissao.SVC_AN, 1, False, Com_NCM, "1", "", Dados)
+        Dim N As XNamespace = Namespace_NFe
+        Dim Valor = Function(Nome As String) XML.Descendants(N + Nome).First().Value
+        Dim Nomes = Function(Nome As String) XML.Descendants(N + Nome).First().Elements().Select(Function(E) E.Name.LocalName)
+
+        Assert.Equal({"ide", "emit", "dest", "det", "det", "total", "transp", "pag"}, Nomes("infNFe"))
+        Assert.Equal({"2", "3550308", "2024-05-02T14:30", "2024-05-02T09:00", "SEFAZ fora do ar desde cedo"},
+                     {Valor("idDest"), Valor("cMunFG"), Valor("dhSaiEnt").Substring(0, 16), Valor("dhCont").Substring(0, 16), Valor("xJust")})
+        Assert.Matches("^[0-9]+(\.[0-9]+)+$", Valor("verProc"))
+        Assert.Equal({"CNPJ", "xNome", "enderEmit", "IE", "CRT"}, Nomes("emit"))
+        Assert.Equal({"Rua A", "3550308", "SP", "01001000", "1"}, {Valor("xLgr"), Valor("cMun"), Valor("UF"), Valor("CEP"), Valor("CRT")})
+        Dim Destino = XML.Descendants(N + "enderDest").First()
+        Assert.Equal({"S/N", "3304557", "RJ"}, {"nro", "cMun", "UF"}.Select(Function(C) Destino.Element(N + C).Value))
+        Assert.Equal({"1", "110042490114"}, {Valor("indIEDest"), XML.Descendants(N + "dest").Elements(N + "IE").First().Value})
+        Assert.Equal({"3.00", "1.50"}, {"vFrete", "vOutro"}.Select(Function(C) XML.Descendants(N + "prod").First().Element(N + C).Value))
+        Dim Total = XML.Descendants(N + "ICMSTot").First()
+        Assert.Equal({"25.00", "5.00", "1.50", "31.50"}, {"vProd", "vFrete", "vOutro", "vNF"}.Select(Function(C) Total.Element(N + C).Value))
+        Assert.Equal({"01", "20.00", "03", "11.50"}, XML.Descendants(N + "detPag").Elements().Select(Function(E) E.Value))
+        ' An item without NCM is refused, named.
+        Dim Erro = Assert.Throws(Of InvalidOperationException)(Function() Montar_XML_NFe(Nota, "SP", "12345678000195", "Loja", "", Nothing, Itens, "Venda", "5102",
+                                                                                          NFe_Tipo_Emissao.Normal, 1, False, Function(I) If(I Is Itens(0), Com_NCM(I), Nothing)))
+        Assert.Contains("B2", Erro.Message)
+    End Sub
+
+    <Fact>
+    Public Sub NFCe_Leva_O_QR_Code_Do_Token_Da_Filial()
+        Dim Nota As New View_Movimento_Resumo_NFe With {.Modelo = "65", .Serie = "1", .Numero = 18, .Tipo_Movimento = "S", .Data_Emissao = New Date(2024, 5, 2)}
+        Dim Dados As New Dados_Nota With {.Emitente = New Filiais With {.NFCe_Id_Token = "000001", .NFCe_Token = "CSC123"}, .Saida = New Date(2024, 5, 2)}
+        Dim XML = Montar_XML_NFe(Nota, "SP", "12345678000195", "Loja", "", New Cli_For With {.CPF = "529.982.247-25", .Estado = "RJ", .Fisica_Juridica = "J", .Fisica_Juridica_Tipo = "I"},
+                                 {New View_Movimento_Prod_Serv With {.Codigo = "A1", .Quantidade = 1, .Preco_Unitario = 5D}}, "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, True,
+                                 Com_NCM, Dados:=Dados)
+        Dim N As XNamespace = Namespace_NFe
+        Assert.Equal({"infNFe", "infNFeSupl"}, XML.Root.Elements().Select(Function(E) E.Name.LocalName))
+        Assert.EndsWith("?p=35240512345678000195650010000000181000000013|2|1|1|0612EC6922A1241ECC063FCC217C8996C9621B50",
+                        XML.Descendants(N + "qrCode").First().Value)
+        ' Within the state, to a consumer who is not a taxpayer, with no exit date.
+        Assert.Equal({"1", "9"}, {XML.Descendants(N + "idDest").First().Value, XML.Descendants(N + "indIEDest").First().Value})
+        Assert.Empty(XML.Descendants(N + "dhSaiEnt"))
+    End Sub
+
+    <Fact>
     Public Sub Nota_Complementar_Refere_A_Nota_De_Origem()
         Dim Nota As New View_Movimento_Resumo_NFe With {.Modelo = "55", .Serie = "1", .Numero = 14, .Tipo_Movimento = "S", .Data_Emissao = New Date(2024, 5, 2)}
         Dim Origem As String = "35240512345678000195550010000000121000000017"
         Dim XML = Montar_XML_NFe(Nota, "SP", "12345678000195", "Loja", "", Nothing, {New View_Movimento_Prod_Serv With {.Codigo = "A1", .Quantidade = 1, .Preco_Unitario = 5D}},
-                                 "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, False, Nothing, Classe_Movimento_NFe_Complementar.Finalidade_Complementar, Origem)
+                                 "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, False, Com_NCM, Classe_Movimento_NFe_Complementar.Finalidade_Complementar, Origem)
         Dim N As XNamespace = Namespace_NFe
         Dim Ide = XML.Descendants(N + "ide").First()
         Assert.Equal("2", Ide.Element(N + "finNFe").Value)
@@ -107,24 +182,8 @@ Public Class NFe_Testes
     Public Sub Nota_E_Assinada_Com_O_Certificado()
         Dim Nota As New View_Movimento_Resumo_NFe With {.Modelo = "55", .Serie = "1", .Numero = 16, .Tipo_Movimento = "S", .Data_Emissao = New Date(2024, 5, 2)}
         Dim XML = Montar_XML_NFe(Nota, "SP", "12345678000195", "Loja", "", Nothing, {New View_Movimento_Prod_Serv With {.Codigo = "A1", .Quantidade = 1, .Preco_Unitario = 5D}},
-                                 "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, False)
-        ' A self-signed test certificate with its private key (password "teste").
-        Dim Certificado As New Security.Cryptography.X509Certificates.X509Certificate2(Convert.FromBase64String(
-                                   "MIIGAQIBAzCCBccGCSqGSIb3DQEHAaCCBbgEggW0MIIFsDCCAq8GCSqGSIb3DQEHBqCCAqAwggKcAgEAMIIClQYJKoZIhvcNAQcBMBwGCiqGSIb3DQEMAQMwDgQIKr3qlgND1Q4CAggA" &
-                                   "gIICaOmFdai4FOD+AYqwPw0w9IcIgZM7ymL/X5Ai9ZavIhU/0xq1KO46TGqf/hVmR/QyjdSPEJFAucQtK5m9+fFkmJJnls0UntSsjm+IuN5BC0sGQn6PLjNrssW3gPdQnn0HA9J4p6va" &
-                                   "mFVugtQVETVZDBLHGTarGYxILzJjdkOsb0BeipHr+ouNsjLJ66iI15V0Rpk1b4odFryVZDGzBrvzD/8BFQ2RxOzIkSM9JhTUR1truuNBL6/qohe3ItLaRbKuUlmz4NgHEmlTJ2Ptlck3" &
-                                   "/esT8rkXl1xWf006ii/u5z6zaPaSuZCDQjEBlsD01FGwcIn7TfqRwxhTVeKJNvS9i2tNBXLcTKYVMlk4ON3ocla7hTPEWR58Q5t16Q38FXnMaT5kIE7J9lZlrkc/T551KPg4RUYQVgcq" &
-                                   "fplW5qlSK7AonbMBiuX32LSUDbdNoUHbDADQxstDLPlPkFdl57M2CuoaSBpFsPs1tcQg0M/T5i9eJi1SXJFSQt/BJeRy1YwXTL7vGgOBdJBiT/BVhrzMGFHqHlg8c0eS3ru0JvoMfoQN" &
-                                   "gBKIhpv59L4zEFbbj3l+QdlHjCBrppNqdKyJwLacWHq3nKgF2mrzj0d89ll0BSqts/7drvst0KjsTKlPxVTXz1bnI/UVJ3uAo1ngUM5ErkK6hK1GuWoc9KAB8c/IYxse3BKhOJ3w3buq" &
-                                   "/okUngBwsEbtMDkgM4JlNqxefRsiWWR7rUqY6RxQcL176bZv63XdVJ9Cw512Sy9cbTunc+go2j//VxyPn/JjyDQUpvYkZee0L7T5R6KdctfrRtMKOAES3hdGqWOW77AwggL5BgkqhkiG" &
-                                   "9w0BBwGgggLqBIIC5jCCAuIwggLeBgsqhkiG9w0BDAoBAqCCAqYwggKiMBwGCiqGSIb3DQEMAQMwDgQIL2LbCSHMwDoCAggABIICgKUQPhU0r7sj+Tqh0KXNZ04UvFl2dUwdxfJgdcpC" &
-                                   "eSZg+Cg6bwDR7XQoiB5rZVeh6Vuwmw+7KHeDSLoYjwhMHOIB1/+kkdwwk/qWFqcatC7xs/cW+Z43tXRmUBeh+uljRKtVGJIZB9xuSdnpZbw1iSLDYh9nTKLwulDX5mCXdZrPHOo3ocRh" &
-                                   "bNOpsBmHjvJ/y/K1mqmzc0xsB4STTNxvQ8k79Lxc9nIEQ6SqG/jNGnw9zsb/WG6A39m5HfkNrJuhLqBnylnkqaVWk1KfhWrS/X6izFXe1R1Z2YowBOR5IYV7B65o07ak//BxflSxZiar" &
-                                   "Rbh567TX1CjUdBgHzf346ONqpCP6ttRJ7aB3Gvys/NnEGe33CeKycKktQMkaZ7ivazAy4YY2OwIhkverqprgkmcUsfNSEcOPDDdSqAt5cdOTXXKbTNmNZPmIAMVaPinO5Q5tRDX7LBUD" &
-                                   "aXXbG8DKBCExlyz34cAxRGpYo71j4rqmu55iGY/fkjzIELOQvcWFTi/8l2lA+u4u4oNw8lRD7BXL9ln/RXdRAemwDEVxNmgr+GzHLEY18dRXDwXdzz7d8xtmS2CM7Rdbi02LU35NCL3w" &
-                                   "NlDb7mmNKY4UloxRGw9rVtZng58Nwze65J9s2t0xH2+6Njw+lFb04C4GjfLUsJleJzkhTDklgWlq4NtaiTwqjqy7RiA52yI/Q1iIw2nPE47ecMxxm41rMqbeum4GkyPMT+DeeQWkjyeN" &
-                                   "Y7mu/tK+v9L5qlNmwfD+aq17kKTwGdbr4/VsSw9pvawfBstJuIWEqI1fvRl1DTE8oivLyVeBJ/LyldbC1o4tZEBK8JMXDegkFg+13aFKsslzi3cXAw0xJTAjBgkqhkiG9w0BCRUxFgQU" &
-                                   "09SEXy5ci0R33DOcHrG443gxth4wMTAhMAkGBSsOAwIaBQAEFFgywtjrYaJHBwmsni3gAR+UeylZBAgqeeB50kTtIQICCAA="), "teste")
+                                 "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, False, Com_NCM)
+        Dim Certificado = Certificado_Teste()
         Dim Assinada As New Xml.XmlDocument With {.PreserveWhitespace = True}
         Assinada.LoadXml(Assinar_XML(XML, Certificado).ToString(SaveOptions.DisableFormatting))
         Dim Assinatura As New Security.Cryptography.Xml.SignedXml(Assinada)

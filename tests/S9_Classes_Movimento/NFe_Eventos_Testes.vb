@@ -35,6 +35,22 @@ Public Class NFe_Eventos_Testes
     End Sub
 
     <Fact>
+    Public Sub Evento_E_Assinado_E_Guardado_Com_A_Resposta()
+        Dim Evento As New NFe_Eventos With {.Chave_NFe = Chave, .Sequencia_Evento = 1, .Justificativa = "Venda desfeita pelo cliente"}
+        Dim XML = Classe_NFe_Eventos.Montar_XML_Evento(Evento, Tipo_Evento.Cancelamento, "SP", "12345678000195", False, "135240000000001", DateTimeOffset.Now)
+        Dim Assinado = Classe_Movimento_NFe.Assinar_XML(XML, NFe_Testes.Certificado_Teste(), "infEvento").ToString(SaveOptions.DisableFormatting)
+        Dim Proc As New Xml.XmlDocument With {.PreserveWhitespace = True}
+        Proc.LoadXml(Classe_NFe_Eventos.Montar_procEventoNFe(Assinado, "<retEnvEvento xmlns=""http://www.portalfiscal.inf.br/nfe""><retEvento versao=""1.00""><infEvento>" &
+                                                                       "<cStat>135</cStat><nProt>135240000000002</nProt></infEvento></retEvento></retEnvEvento>"))
+        Assert.Equal({"evento", "retEvento"}, Proc.DocumentElement.ChildNodes.Cast(Of Xml.XmlNode)().Select(Function(E) E.LocalName))
+        Assert.Equal("135240000000002", DirectCast(Proc.DocumentElement.LastChild, Xml.XmlElement).GetElementsByTagName("nProt", Classe_Movimento_NFe.Namespace_NFe)(0).InnerText)
+        Dim Assinatura As New Security.Cryptography.Xml.SignedXml(Proc)
+        Assinatura.LoadXml(DirectCast(Proc.GetElementsByTagName("Signature", "http://www.w3.org/2000/09/xmldsig#")(0), Xml.XmlElement))
+        Assert.Equal("#ID110111" & Chave & "01", DirectCast(Assinatura.SignedInfo.References(0), Security.Cryptography.Xml.Reference).Uri)
+        Assert.True(Assinatura.CheckSignature(NFe_Testes.Certificado_Teste(), True))
+    End Sub
+
+    <Fact>
     Public Sub Resposta_Do_Evento_Registrado_Com_cStat_135_Ou_136_Do_retEvento()
         Dim Resposta = Function(cStat As String) New Classe_NFe_Eventos.Retorno_Evento("<retEnvEvento xmlns=""http://www.portalfiscal.inf.br/nfe""><cStat>128</cStat><retEvento><infEvento><cStat>" &
                                                                                        cStat & "</cStat><xMotivo>Motivo</xMotivo></infEvento></retEvento></retEnvEvento>")

@@ -40,6 +40,11 @@ Partial Public Module Ambiente
         ''' <summary>Version text of the program.</summary>
         Public Property Versao As String = ""
 
+        ''' <summary>The name and version of the program started (of this library when no program started it).</summary>
+        Public Shared Function Programa_Iniciado() As Reflection.AssemblyName
+            Return If(Reflection.Assembly.GetEntryAssembly(), GetType(Sistema).Assembly).GetName()
+        End Function
+
         Public Property Rodando_Via_Internet As Boolean
         Public Property Utilizando_Base_Offline As Boolean
         Public Property Tem_Serie_Fiscal As Boolean

@@ -116,6 +116,17 @@ Public Class Cli_For
         End Set
     End Property
 
+    ' The RG of a person; of a company, its state registration (IE), which its NF-e carry.
+    Private _RG As String
+    Public Property RG As String
+        Get
+            Return _RG
+        End Get
+        Set(value As String)
+            SetProperty(_RG, value)
+        End Set
+    End Property
+
     Private _Cidade As String
     Public Property Cidade As String
         Get

@@ -16,7 +16,7 @@ Public Class Classe_Fiscal_Menu_Fiscal
     Public Shared Sub Identificacao_PAF_ECF()
         Dim Filial = Ambiente.Filial_Atual.Instancia
         Dim Parametros = Parametros_Atuais()
-        Dim Programa = Classe_Informacoes_Sistema_BD.Programa_Iniciado()
+        Dim Programa = Ambiente.Sistema.Programa_Iniciado()
         Dim Linhas As New List(Of String) From {
             "IDENTIFICAÇÃO DO PAF-ECF",
             "Empresa: " & If(Filial Is Nothing, "", CStr(Filial.Nome)),

@@ -5,6 +5,7 @@ Imports System.Security.Cryptography.Xml
 Imports System.Threading.Tasks
 Imports System.Xml.Linq
 Imports S9_Ambiente
+Imports S9_Ambiente.Enumerador.Financeiro
 Imports S9_Ambiente.Enumerador.Movimento
 Imports S9_Ambiente.Enumerador.Movimento.NFe
 Imports S9_Classe_Dados
@@ -513,6 +514,14 @@ Public Class Classe_Movimento_NFe
             If Finalidade = Classe_Movimento_NFe_Complementar.Finalidade_Complementar AndAlso String.IsNullOrEmpty(Chave_Referenciada) Then
                 Throw New InvalidOperationException("A NF-e da nota de origem da nota complementar não foi encontrada.")
             End If
+            Dim Emitente As Filiais = CType(Filial, Filiais)
+            Dim Ordens_Cidades = {Emitente.Ordem_Cidade, If(Destinatario Is Nothing, 0, Destinatario.Ordem_Cidade)}
+            Dim Municipios = Contexto.Set(Of Cidades)().Where(Function(C) Ordens_Cidades.Contains(C.Ordem)).ToDictionary(Function(C) C.Ordem, Function(C) C.Cod_Ibge)
+            Dim Municipio = Function(Ordem As Integer) If(Municipios.ContainsKey(Ordem), Municipios(Ordem), "")
+            Dim Dados_Da_Nota As New Dados_Nota With {
+                .Emitente = Emitente, .Municipio_Emitente = Municipio(Emitente.Ordem_Cidade), .Municipio_Destinatario = Municipio(Ordens_Cidades(1)),
+                .Saida = If(Modelo_Nota = "65", Nothing, Dados_Hora_Saida_NFe.Data_Hora()), .Contingencia = Classe_NFe_Contingencia.Contingencia_Atual(Identificacao),
+                .Pagamentos = Pagamentos_Movimento(Contexto, Ordem_Movimento)}
             With Nota
                 .Sequencia = Movimento.Linha.Sequencia
                 .Tipo_Movimento = If(Entrada, "E", "S")
@@ -521,8 +530,8 @@ Public Class Classe_Movimento_NFe
                 .Nome_Cli_For = If(Destinatario Is Nothing, "", Destinatario.Nome)
                 Dim XML = Montar_XML_NFe(Nota, UF_Filial(), CStr(Filial.CNPJ), CStr(Filial.Nome), CStr(Filial.IE), Destinatario, Itens, Natureza, CFOP,
                                          Classe_NFe_Contingencia.Tipo_Emissao_Atual(Identificacao), New Random().Next(1, 99999999), Producao_Filial(),
-                                         Function(I) If(Dados.ContainsKey(I), Dados(I), Nothing), Finalidade, Chave_Referenciada)
-                .XML_NFe = Assinar_XML(XML, Certificado_Filial(Contexto, Ordem_Filial)).ToString(SaveOptions.DisableFormatting)
+                                         Function(I) If(Dados.ContainsKey(I), Dados(I), Nothing), Finalidade, Chave_Referenciada, Dados_Da_Nota)
+                .XML_NFe = Assinar_XML(XML, Certificado_Filial(Ordem_Filial)).ToString(SaveOptions.DisableFormatting)
                 .Situacao = ""
                 .Mensagem_Retorno = ""
             End With
@@ -559,11 +568,41 @@ Public Class Classe_Movimento_NFe
     End Function
 
     ''' <summary>
+    ''' The payments of the movement's settlement (Financeiro_Formas_Recebimento_Pagamento_v2 and its accounts) by their
+    ''' form of the note (tPag: 01 money, 02 cheque, 03 credit card, 04 debit card, 05 store credit, 15 bank slip, 16
+    ''' bank deposit), summed per form.
+    ''' </summary>
+    Friend Shared Function Pagamentos_Movimento(Contexto As S9DbContext, Ordem_Movimento As Integer) As List(Of KeyValuePair(Of String, Decimal))
+        Dim Pagamentos As New List(Of KeyValuePair(Of String, Decimal))
+        Dim Adicionar = Sub(Forma As String, Valor As Decimal) Pagamentos.Add(New KeyValuePair(Of String, Decimal)(Forma, Valor))
+        For Each Recebimento In Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().AsNoTracking().Where(Function(R) R.Ordem_Movimento = Ordem_Movimento).ToList()
+            Adicionar("01", Recebimento.Dinheiro_Valor)
+            Adicionar("05", Recebimento.Credito_Valor + Recebimento.Conta_Caderno_Valor + Recebimento.Vale_Valor)
+            Adicionar("16", Recebimento.Conta_Bancaria_Valor)
+            Dim Registro As Integer = Recebimento.Ordem
+            For Each Conta In Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)().AsNoTracking().Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento = Registro).ToList()
+                Select Case CType(CInt(Val(Conta.Tipo)), Tipos_Conta)
+                    Case Tipos_Conta.Cheque, Tipos_Conta.Cheque_Prazo, Tipos_Conta.Cheque_Pre, Tipos_Conta.Cheque_A_Vista : Adicionar("02", Conta.Valor)
+                    Case Tipos_Conta.Cart_o_de_Cr_dito, Tipos_Conta.Cartoes, Tipos_Conta.Cart_o_de_Conv_nio : Adicionar("03", Conta.Valor)
+                    Case Tipos_Conta.Cart_o_de_D_bito : Adicionar("04", Conta.Valor)
+                    Case Tipos_Conta.Boleto : Adicionar("15", Conta.Valor)
+                    Case Tipos_Conta.Caixa : Adicionar("01", Conta.Valor)
+                    Case Else : Adicionar("05", Conta.Valor)
+                End Select
+            Next
+        Next
+        Return Pagamentos.Where(Function(P) P.Value > 0).GroupBy(Function(P) P.Key).Select(Function(G) New KeyValuePair(Of String, Decimal)(G.Key, G.Sum(Function(P) P.Value))).ToList()
+    End Function
+
+    ''' <summary>
     ''' The branch's digital certificate (Filiais_Certificados) as installed, with its private key, for the user of this
     ''' computer; says which is missing when the branch has none, or when none of its certificates is installed.
     ''' </summary>
-    Private Shared Function Certificado_Filial(Contexto As S9DbContext, Ordem_Filial As Integer) As X509Certificate2
-        Dim Certificados = Contexto.Set(Of Filiais_Certificados)().AsNoTracking().Where(Function(C) C.Ordem_Filial = Ordem_Filial).ToList()
+    Friend Shared Function Certificado_Filial(Ordem_Filial As Integer) As X509Certificate2
+        Dim Certificados As List(Of Filiais_Certificados)
+        Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+            Certificados = Contexto.Set(Of Filiais_Certificados)().AsNoTracking().Where(Function(C) C.Ordem_Filial = Ordem_Filial).ToList()
+        End Using
         If Certificados.Count = 0 Then Throw New InvalidOperationException("A filial não tem certificado digital configurado (Parâmetros da Filial, Certificados); a nota não pode ser assinada.")
         Dim Repositorio As New X509Store(StoreName.My, StoreLocation.CurrentUser)
         Try
@@ -579,15 +618,16 @@ Public Class Classe_Movimento_NFe
     End Function
 
     ''' <summary>
-    ''' Signs the note's infNFe (enveloped XML signature, canonical XML, RSA-SHA1 with the SHA-1 digest the NF-e layout
-    ''' asks) with the certificate; the Signature is added to the NFe element after infNFe.
+    ''' Signs the note's infNFe, or the element named Elemento (an event's infEvento, a voiding's infInut), with the
+    ''' certificate (enveloped XML signature, canonical XML, RSA-SHA1 with the SHA-1 digest the NF-e layout asks); the
+    ''' Signature is added to the element's parent after it.
     ''' </summary>
-    Public Shared Function Assinar_XML(Nota As XDocument, Certificado As X509Certificate2) As XDocument
+    Public Shared Function Assinar_XML(Nota As XDocument, Certificado As X509Certificate2, Optional Elemento As String = "infNFe") As XDocument
         Dim Documento As New Xml.XmlDocument With {.PreserveWhitespace = True}
         Using Leitor = Nota.CreateReader()
             Documento.Load(Leitor)
         End Using
-        Dim Inf = DirectCast(Documento.GetElementsByTagName("infNFe", Namespace_NFe)(0), Xml.XmlElement)
+        Dim Inf = DirectCast(Documento.GetElementsByTagName(Elemento, Namespace_NFe)(0), Xml.XmlElement)
         Dim Assinatura As New SignedXml(Documento) With {.SigningKey = Certificado.GetRSAPrivateKey()}
         Assinatura.SignedInfo.SignatureMethod = SignedXml.XmlDsigRSASHA1Url
         Dim Referencia As New Reference("#" & Inf.GetAttribute("Id")) With {.DigestMethod = SignedXml.XmlDsigSHA1Url}
@@ -599,6 +639,11 @@ Public Class Classe_Movimento_NFe
         Assinatura.ComputeSignature()
         Inf.ParentNode.AppendChild(Documento.ImportNode(Assinatura.GetXml(), True))
         Return XDocument.Parse(Documento.OuterXml)
+    End Function
+
+    ''' <summary>Signs the element Elemento of the XML (Assinar_XML) with the current branch's certificate; the signed XML as text.</summary>
+    Public Shared Function Assinar_Filial(XML As XDocument, Elemento As String) As String
+        Return Assinar_XML(XML, Certificado_Filial(CInt(Ambiente.Filial_Atual.Instancia.Ordem)), Elemento).ToString(SaveOptions.DisableFormatting)
     End Function
 
     ''' <summary>
@@ -778,6 +823,20 @@ Public Class Classe_Movimento_NFe
         Public Property Classe_Imposto As View_Classe_Imposto_Operacao
     End Class
 
+    ''' <summary>
+    ''' What the note takes beyond its items: the issuer's branch (address, phone, tax regime CRT, NFC-e token and its
+    ''' identifier), the IBGE codes of the issuer's and the recipient's cities, the date and time of exit, the
+    ''' contingency in force and the payments (form of the note, tPag, and value).
+    ''' </summary>
+    Public Class Dados_Nota
+        Public Property Emitente As New Filiais
+        Public Property Municipio_Emitente As String = ""
+        Public Property Municipio_Destinatario As String = ""
+        Public Property Saida As Date?
+        Public Property Contingencia As NFe_Contingencia
+        Public Property Pagamentos As New List(Of KeyValuePair(Of String, Decimal))
+    End Class
+
     ''' <summary>The taxes of the items summed into the note's totals (ICMSTot).</summary>
     Private Class Totais_Impostos
         Public Base_ICMS, ICMS, Base_ST, ST, IPI, PIS, COFINS As Decimal
@@ -785,16 +844,21 @@ Public Class Classe_Movimento_NFe
 
     ''' <summary>
     ''' Builds the XML of a note (layout 4.00, not signed): ide with the access key (written into Nota.Chave_Acesso),
-    ''' its finality and, when it refers to another note, that note's key (NFref), the issuer, the recipient (CPF or
-    ''' CNPJ), one det per item (its own CFOP, else CFOP; value = quantity x unit price, discount the item's discount
-    ''' value; NCM and unit of Dados_Itens; the tax groups of the item's CSTs, else of its tax class) and the ICMSTot
-    ''' totals of products, discounts, taxes and note.
+    ''' the exit's date, the destination (inside the state, interstate, abroad), the issuer's city, the program's
+    ''' version, the contingency's start and reason, its finality and, when it refers to another note, that note's key
+    ''' (NFref); the issuer with its address and tax regime; the recipient (CPF or CNPJ) with its address and its ICMS
+    ''' standing (Fisica_Juridica_Tipo; a taxpayer's IE, kept as its RG); one det per item (its own CFOP, else CFOP;
+    ''' value = quantity x unit price, its freight, discount and accessory expenses; NCM, required, and unit of
+    ''' Dados_Itens; the tax groups of the item's CSTs, else of its tax class); the ICMSTot totals; the payments (none,
+    ''' 90, for an adjustment or a return) and, for the NFC-e, its QR code (infNFeSupl) from the branch's CSC token.
+    ''' Dados gives the issuer's branch and the rest (Dados_Nota); an item without NCM is refused, naming it.
     ''' </summary>
     Public Shared Function Montar_XML_NFe(Nota As View_Movimento_Resumo_NFe, UF_Emitente As String, CNPJ_Emitente As String, Nome_Emitente As String,
                                           IE_Emitente As String, Destinatario As Cli_For, Itens As IEnumerable(Of View_Movimento_Prod_Serv),
                                           Natureza_Operacao As String, CFOP As String, Tipo_Emissao As NFe_Tipo_Emissao, Codigo_Numerico As Integer,
                                           Producao As Boolean, Optional Dados_Itens As Func(Of View_Movimento_Prod_Serv, Dados_Fiscais_Item) = Nothing,
-                                          Optional Finalidade As String = "1", Optional Chave_Referenciada As String = "") As XDocument
+                                          Optional Finalidade As String = "1", Optional Chave_Referenciada As String = "",
+                                          Optional Dados As Dados_Nota = Nothing) As XDocument
         Dim N As XNamespace = Namespace_NFe
         Dim Cultura = CultureInfo.InvariantCulture
         Dim Valor2 = Function(V As Decimal) Math.Round(V, 2, MidpointRounding.AwayFromZero).ToString("0.00", Cultura)
@@ -802,25 +866,32 @@ Public Class Classe_Movimento_NFe
         Dim Chave As String = Gerar_Chave_Acesso(UF_Emitente, Emissao, CNPJ_Emitente, Nota.Modelo, CInt(Val(Nota.Serie)), Nota.Numero, Tipo_Emissao, Codigo_Numerico)
         Nota.Chave_Acesso = Chave
         Dim NFCe As Boolean = Nota.Modelo = "65"
+        If Dados Is Nothing Then Dados = New Dados_Nota
+        Dim Digitos = Function(Texto As String) JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(If(Texto, ""))
+        Dim Data_Hora = Function(Data As Date) Data.ToString("yyyy-MM-ddTHH:mm:sszzz", Cultura)
 
         Dim Detalhes As New List(Of XElement)
         Dim Totais As New Totais_Impostos
-        Dim Total_Produtos As Decimal = 0, Total_Desconto As Decimal = 0, Numero_Item As Integer = 0
+        Dim Total_Produtos As Decimal = 0, Total_Desconto As Decimal = 0, Total_Frete As Decimal = 0, Total_Outro As Decimal = 0, Numero_Item As Integer = 0
         For Each Item In Itens
             Numero_Item += 1
-            Dim Dados As Dados_Fiscais_Item = If(Dados_Itens Is Nothing, Nothing, Dados_Itens(Item))
-            If Dados Is Nothing Then Dados = New Dados_Fiscais_Item
-            Dim Unidade As String = If(String.IsNullOrEmpty(Dados.Unidade), "UN", Dados.Unidade)
+            Dim Dados_Item As Dados_Fiscais_Item = If(Dados_Itens Is Nothing, Nothing, Dados_Itens(Item))
+            If Dados_Item Is Nothing OrElse String.IsNullOrEmpty(Dados_Item.NCM) Then
+                Throw New InvalidOperationException("O item " & Item.Codigo & " - " & Item.Nome & " não tem NCM: informe o NCM do produto.")
+            End If
+            Dim Unidade As String = If(String.IsNullOrEmpty(Dados_Item.Unidade), "UN", Dados_Item.Unidade)
             Dim Valor_Produto As Decimal = Math.Round(Item.Quantidade * Item.Preco_Unitario, 2, MidpointRounding.AwayFromZero)
             Dim Desconto As Decimal = Item.Desconto_Valor
             Dim CFOP_Item As String = If(String.IsNullOrEmpty(Item.Codigo_CFOP_Prod_NF), Item.CFOP_NF, Item.Codigo_CFOP_Prod_NF)
             Total_Produtos += Valor_Produto
             Total_Desconto += Desconto
+            Total_Frete += Item.Frete_Valor
+            Total_Outro += Item.Despesa_Acessoria
             Dim Produto As New XElement(N + "prod",
                 New XElement(N + "cProd", Item.Codigo),
                 New XElement(N + "cEAN", "SEM GTIN"),
-                New XElement(N + "xProd", Item.Nome))
-            If Not String.IsNullOrEmpty(Dados.NCM) Then Produto.Add(New XElement(N + "NCM", Dados.NCM))
+                New XElement(N + "xProd", Item.Nome),
+                New XElement(N + "NCM", Dados_Item.NCM))
             Produto.Add(New XElement(N + "CFOP", If(String.IsNullOrEmpty(CFOP_Item), CFOP, CFOP_Item)),
                 New XElement(N + "uCom", Unidade),
                 New XElement(N + "qCom", Item.Quantidade.ToString("0.0000", Cultura)),
@@ -830,14 +901,19 @@ Public Class Classe_Movimento_NFe
                 New XElement(N + "uTrib", Unidade),
                 New XElement(N + "qTrib", Item.Quantidade.ToString("0.0000", Cultura)),
                 New XElement(N + "vUnTrib", Item.Preco_Unitario.ToString("0.00########", Cultura)))
+            If Item.Frete_Valor > 0 Then Produto.Add(New XElement(N + "vFrete", Valor2(Item.Frete_Valor)))
             If Desconto > 0 Then Produto.Add(New XElement(N + "vDesc", Valor2(Desconto)))
+            If Item.Despesa_Acessoria > 0 Then Produto.Add(New XElement(N + "vOutro", Valor2(Item.Despesa_Acessoria)))
             Produto.Add(New XElement(N + "indTot", "1"))
             Dim Det As New XElement(N + "det", New XAttribute("nItem", Numero_Item), Produto)
-            Dim Imposto = Montar_Impostos_Item(N, Item, Dados.Classe_Imposto, Valor_Produto - Desconto, Not NFCe, Totais)
+            Dim Imposto = Montar_Impostos_Item(N, Item, Dados_Item.Classe_Imposto, Valor_Produto - Desconto, Not NFCe, Totais)
             If Imposto.HasElements Then Det.Add(Imposto)
             Detalhes.Add(Det)
         Next
         If Numero_Item = 0 Then Throw New InvalidOperationException("A nota não tem itens.")
+        Dim Filial = Dados.Emitente
+        Dim UF_Destino As String = If(Destinatario?.Estado, "").Trim().ToUpperInvariant()
+        Dim Destino As String = If(NFCe OrElse UF_Destino = "" OrElse UF_Destino = UF_Emitente.Trim().ToUpperInvariant(), "1", If(UF_Destino = "EX", "3", "2"))
 
         Dim Ide As New XElement(N + "ide",
             New XElement(N + "cUF", Codigo_UF(UF_Emitente)),
@@ -846,9 +922,11 @@ Public Class Classe_Movimento_NFe
             New XElement(N + "mod", Nota.Modelo),
             New XElement(N + "serie", CInt(Val(Nota.Serie))),
             New XElement(N + "nNF", Nota.Numero),
-            New XElement(N + "dhEmi", Emissao.ToString("yyyy-MM-ddTHH:mm:sszzz", Cultura)),
+            New XElement(N + "dhEmi", Data_Hora(Emissao)),
+            If(NFCe OrElse Not Dados.Saida.HasValue, Nothing, New XElement(N + "dhSaiEnt", Data_Hora(Dados.Saida.Value))),
             New XElement(N + "tpNF", If(Nota.Tipo_Movimento = "E", "0", "1")),
-            New XElement(N + "idDest", "1"),
+            New XElement(N + "idDest", Destino),
+            New XElement(N + "cMunFG", Dados.Municipio_Emitente),
             New XElement(N + "tpImp", If(NFCe, "4", "1")),
             New XElement(N + "tpEmis", CInt(Tipo_Emissao)),
             New XElement(N + "cDV", Chave.Substring(43)),
@@ -857,38 +935,71 @@ Public Class Classe_Movimento_NFe
             New XElement(N + "indFinal", If(NFCe, "1", "0")),
             New XElement(N + "indPres", "1"),
             New XElement(N + "procEmi", "0"),
-            New XElement(N + "verProc", Ambiente.Versao_Shop.Completa))
+            New XElement(N + "verProc", Ambiente.Sistema.Programa_Iniciado().Version.ToString()))
+        If Tipo_Emissao <> NFe_Tipo_Emissao.Normal AndAlso Dados.Contingencia IsNot Nothing Then
+            Ide.Add(New XElement(N + "dhCont", Data_Hora(Dados.Contingencia.Data)), New XElement(N + "xJust", Dados.Contingencia.Justificativa))
+        End If
         If Not String.IsNullOrEmpty(Chave_Referenciada) Then Ide.Add(New XElement(N + "NFref", New XElement(N + "refNFe", Chave_Referenciada)))
 
+        ' enderEmit / enderDest: street, number, complement, district, city (IBGE code and name), state, postcode, country, phone.
+        Dim Endereco = Function(Nome As String, Rua As String, Numero As String, Complemento As String, Bairro As String, Municipio As String,
+                                Cidade As String, UF As String, CEP As String, Fone As String) _
+            New XElement(N + Nome, New XElement(N + "xLgr", Rua), New XElement(N + "nro", If(String.IsNullOrWhiteSpace(Numero), "S/N", Numero)),
+                         If(String.IsNullOrWhiteSpace(Complemento), Nothing, New XElement(N + "xCpl", Complemento)), New XElement(N + "xBairro", Bairro),
+                         New XElement(N + "cMun", Municipio), New XElement(N + "xMun", Cidade), New XElement(N + "UF", UF), If(Digitos(CEP) = "", Nothing, New XElement(N + "CEP", Digitos(CEP))),
+                         New XElement(N + "cPais", "1058"), New XElement(N + "xPais", "BRASIL"), If(Digitos(Fone) = "", Nothing, New XElement(N + "fone", Digitos(Fone))))
         Dim Emitente As New XElement(N + "emit",
-            New XElement(N + "CNPJ", New String(CNPJ_Emitente.Where(Function(C) Char.IsDigit(C)).ToArray())),
+            New XElement(N + "CNPJ", Digitos(CNPJ_Emitente)),
             New XElement(N + "xNome", Nome_Emitente),
-            New XElement(N + "IE", If(IE_Emitente, "")))
+            Endereco("enderEmit", Filial.Endereco, Filial.Numero, "", Filial.Bairro, Dados.Municipio_Emitente, Filial.Cidade, UF_Emitente, Filial.CEP, Filial.Telefone),
+            New XElement(N + "IE", If(IE_Emitente, "")),
+            New XElement(N + "CRT", Filial.CRT))
 
         Dim Infnfe As New XElement(N + "infNFe", New XAttribute("Id", "NFe" & Chave), New XAttribute("versao", "4.00"), Ide, Emitente)
         If Destinatario IsNot Nothing Then
-            Dim CNPJ_Dest As String = JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(Destinatario.CNPJ)
-            Dim CPF_Dest As String = JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(Destinatario.CPF)
-            Dim Destino As New XElement(N + "dest")
-            If CNPJ_Dest <> "" Then Destino.Add(New XElement(N + "CNPJ", CNPJ_Dest)) Else If CPF_Dest <> "" Then Destino.Add(New XElement(N + "CPF", CPF_Dest))
-            Destino.Add(New XElement(N + "xNome", Nota.Nome_Cli_For), New XElement(N + "indIEDest", "9"))
-            Infnfe.Add(Destino)
+            Dim CNPJ_Dest As String = Digitos(Destinatario.CNPJ)
+            Dim CPF_Dest As String = Digitos(Destinatario.CPF)
+            Dim Dest As New XElement(N + "dest")
+            If CNPJ_Dest <> "" Then Dest.Add(New XElement(N + "CNPJ", CNPJ_Dest)) Else If CPF_Dest <> "" Then Dest.Add(New XElement(N + "CPF", CPF_Dest))
+            Dest.Add(New XElement(N + "xNome", Nota.Nome_Cli_For))
+            If Not NFCe OrElse Not String.IsNullOrWhiteSpace(Destinatario.Endereco) Then
+                Dest.Add(Endereco("enderDest", Destinatario.Endereco, Destinatario.Numero, Destinatario.Complemento, Destinatario.Bairro, Dados.Municipio_Destinatario,
+                                  Destinatario.Cidade, UF_Destino, Destinatario.CEP, Destinatario.Fone_1))
+            End If
+            ' 1 a taxpayer with its IE, 2 a taxpayer exempt of registration, 9 not a taxpayer (always so in the NFC-e).
+            Dim Empresa As Boolean = Not NFCe AndAlso Destinatario.Fisica_Juridica = "J"
+            Dim IE_Dest As String = Digitos(Destinatario.RG)
+            Dim Indicador As String = If(Empresa AndAlso Destinatario.Fisica_Juridica_Tipo = "C" AndAlso IE_Dest <> "", "1", If(Empresa AndAlso Destinatario.Fisica_Juridica_Tipo = "I", "2", "9"))
+            Dest.Add(New XElement(N + "indIEDest", Indicador), If(Indicador = "1", New XElement(N + "IE", IE_Dest), Nothing))
+            Infnfe.Add(Dest)
         End If
         Infnfe.Add(Detalhes)
 
-        Dim Total_Nota As Decimal = Total_Produtos - Total_Desconto + Totais.ST + Totais.IPI
+        Dim Total_Nota As Decimal = Total_Produtos - Total_Desconto + Totais.ST + Totais.IPI + Total_Frete + Total_Outro
         Nota.Valor_Total = Total_Nota
         Infnfe.Add(New XElement(N + "total", New XElement(N + "ICMSTot",
             New XElement(N + "vBC", Valor2(Totais.Base_ICMS)), New XElement(N + "vICMS", Valor2(Totais.ICMS)), New XElement(N + "vICMSDeson", "0.00"),
             New XElement(N + "vFCP", "0.00"), New XElement(N + "vBCST", Valor2(Totais.Base_ST)), New XElement(N + "vST", Valor2(Totais.ST)),
             New XElement(N + "vFCPST", "0.00"), New XElement(N + "vFCPSTRet", "0.00"),
-            New XElement(N + "vProd", Valor2(Total_Produtos)), New XElement(N + "vFrete", "0.00"), New XElement(N + "vSeg", "0.00"),
+            New XElement(N + "vProd", Valor2(Total_Produtos)), New XElement(N + "vFrete", Valor2(Total_Frete)), New XElement(N + "vSeg", "0.00"),
             New XElement(N + "vDesc", Valor2(Total_Desconto)), New XElement(N + "vII", "0.00"), New XElement(N + "vIPI", Valor2(Totais.IPI)),
             New XElement(N + "vIPIDevol", "0.00"), New XElement(N + "vPIS", Valor2(Totais.PIS)), New XElement(N + "vCOFINS", Valor2(Totais.COFINS)),
-            New XElement(N + "vOutro", "0.00"), New XElement(N + "vNF", Valor2(Total_Nota)))))
+            New XElement(N + "vOutro", Valor2(Total_Outro)), New XElement(N + "vNF", Valor2(Total_Nota)))))
         Infnfe.Add(New XElement(N + "transp", New XElement(N + "modFrete", "9")))
+        Dim Pagamentos = Dados.Pagamentos
+        If {"3", "4"}.Contains(Finalidade) OrElse Pagamentos.Count = 0 Then Pagamentos = New List(Of KeyValuePair(Of String, Decimal)) From {New KeyValuePair(Of String, Decimal)("90", 0D)}
+        Infnfe.Add(New XElement(N + "pag", Pagamentos.Select(Function(P) New XElement(N + "detPag", New XElement(N + "tPag", P.Key), New XElement(N + "vPag", Valor2(P.Value))))))
 
-        Return New XDocument(New XDeclaration("1.0", "UTF-8", Nothing), New XElement(N + "NFe", Infnfe))
+        Dim Documento As New XElement(N + "NFe", Infnfe)
+        If NFCe Then
+            ' The QR code of the NFC-e issued online (version 2): key|2|environment|token id|SHA-1 of those with the CSC.
+            Dim Parametros As String = Chave & "|2|" & If(Producao, "1", "2") & "|" & CInt(Val(Filial.NFCe_Id_Token))
+            Dim Hash = Security.Cryptography.SHA1.Create().ComputeHash(Text.Encoding.UTF8.GetBytes(Parametros & Filial.NFCe_Token))
+            Documento.Add(New XElement(N + "infNFeSupl",
+                New XElement(N + "qrCode", Classe_NFe_WebServices.Endereco("65", "QRCode") & "?p=" & Parametros & "|" & BitConverter.ToString(Hash).Replace("-", "")),
+                New XElement(N + "urlChave", Classe_NFe_WebServices.Endereco("65", "Consulta_Chave_Acesso"))))
+        End If
+        Return New XDocument(New XDeclaration("1.0", "UTF-8", Nothing), Documento)
     End Function
 
     ''' <summary>

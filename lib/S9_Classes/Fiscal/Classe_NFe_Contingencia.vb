@@ -100,13 +100,18 @@ Public Class Classe_NFe_Contingencia
 
     ''' <summary>The mode in force for the document in the current branch: the latest change, or normal issuing.</summary>
     Public Shared Function Tipo_Emissao_Atual(Identificacao_Documento As Identificacao_Documento) As NFe_Tipo_Emissao
+        Dim Ultima = Contingencia_Atual(Identificacao_Documento)
+        If Ultima Is Nothing Then Return NFe_Tipo_Emissao.Normal
+        Return CType(CInt(Val(Ultima.Tipo_Contingencia)), NFe_Tipo_Emissao)
+    End Function
+
+    ''' <summary>The latest change of mode of the document in the current branch (its date and reason), or Nothing.</summary>
+    Public Shared Function Contingencia_Atual(Identificacao_Documento As Identificacao_Documento) As NFe_Contingencia
         Dim Modelo As String = Modelo_Documento(Identificacao_Documento)
         Dim Filial As Integer = Ordem_Filial_Atual()
         Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
-            Dim Ultima = Contexto.Set(Of NFe_Contingencia)().Where(Function(C) C.Modelo = Modelo AndAlso C.Ordem_Filial = Filial).
+            Return Contexto.Set(Of NFe_Contingencia)().AsNoTracking().Where(Function(C) C.Modelo = Modelo AndAlso C.Ordem_Filial = Filial).
                 OrderByDescending(Function(C) C.Ordem).FirstOrDefault()
-            If Ultima Is Nothing Then Return NFe_Tipo_Emissao.Normal
-            Return CType(CInt(Val(Ultima.Tipo_Contingencia)), NFe_Tipo_Emissao)
         End Using
     End Function
 

@@ -73,7 +73,7 @@ Public Class Classe_NFe_Inutilizacao
     End Function
 
     ''' <summary>
-    ''' Checks the range, sends the request to the SEFAZ and, when it answers that the numbers were voided (cStat 102),
+    ''' Checks the range, sends the request, signed with the branch's certificate, to the SEFAZ and, when it answers that the numbers were voided (cStat 102),
     ''' writes the voiding with its protocol. Any other answer is thrown with the SEFAZ's reason.
     ''' </summary>
     Public Sub Enviar_Inutilizacao()
@@ -82,7 +82,7 @@ Public Class Classe_NFe_Inutilizacao
         Dim UF As String = Classe_Movimento_NFe.UF_Filial()
         Dim Producao As Boolean = Classe_Movimento_NFe.Producao_Filial()
         Dim XML = Montar_XML_Inutilizacao(Linha, UF, CStr(Filial.CNPJ), Producao)
-        Linha.XML = XML.ToString()
+        Linha.XML = Classe_Movimento_NFe.Assinar_Filial(XML, "infInut")
 
         Dim Resposta = XDocument.Parse(New Servico_NFe_SEFAZ().Inutilizar(Linha.XML, UF, Producao))
         Dim N As XNamespace = Classe_Movimento_NFe.Namespace_NFe

@@ -8,8 +8,9 @@ Imports S9_Excecao.Excecoes.Validacao
 ''' <summary>
 ''' The events of the NF-e or NFC-e of a movement (table NFe_Eventos): Encontra_NFe reads the movement's note and its
 ''' last event of the type set (Tipo_Evento), or starts a new one; Cancelar_NFe and Enviar_Carta_Correcao_NFe check
-''' it, build the event (envEvento), send it to the SEFAZ (Servico_NFe_SEFAZ) and, when the SEFAZ registers it (cStat
-''' 135 or 136), write it with its protocol; a cancelled note is marked so. Any other answer is thrown with its reason.
+''' it, build the event (envEvento) signed with the branch's certificate, send it to the SEFAZ (Servico_NFe_SEFAZ) and,
+''' when the SEFAZ registers it (cStat 135 or 136), write it with its protocol and keep it with the answer
+''' (procEventoNFe); a cancelled note is marked so. Any other answer is thrown with its reason.
 ''' </summary>
 Public Class Classe_NFe_Eventos
     Inherits S9Classe_Dados(Of NFe_Eventos)
@@ -132,12 +133,13 @@ Public Class Classe_NFe_Eventos
         Dim UF As String = Classe_Movimento_NFe.UF_Filial()
         Dim Producao As Boolean = Classe_Movimento_NFe.Producao_Filial()
         Linha.Tipo_Evento = Tipo
-        Linha.XML = Montar_XML_Evento(Linha, Tipo, UF, CStr(Filial.CNPJ), Producao, Protocolo_Autorizacao, Date.Now).ToString()
+        Linha.XML = Classe_Movimento_NFe.Assinar_Filial(Montar_XML_Evento(Linha, Tipo, UF, CStr(Filial.CNPJ), Producao, Protocolo_Autorizacao, Date.Now), "infEvento")
 
         Dim Resposta = Enviar_Evento_SEFAZ(Linha.XML, UF, Producao)
         If Not Resposta.Registrado Then
             Throw New InvalidOperationException("A SEFAZ não registrou o evento: " & Resposta.Valor("cStat") & " - " & Resposta.Valor("xMotivo"))
         End If
+        Linha.XML = Montar_procEventoNFe(Linha.XML, Resposta.XML)
         Linha.Codigo_Status = Resposta.Valor("cStat")
         Linha.Descricao_Status = Resposta.Valor("xMotivo")
         Linha.Protocolo_Evento = Resposta.Valor("nProt")
@@ -185,6 +187,13 @@ Public Class Classe_NFe_Eventos
             End Get
         End Property
     End Class
+
+    ''' <summary>The event registered as it is distributed (procEventoNFe): the signed event with the SEFAZ's answer (retEvento).</summary>
+    Public Shared Function Montar_procEventoNFe(XML_Evento As String, XML_Resposta As String) As String
+        Dim N As XNamespace = Classe_Movimento_NFe.Namespace_NFe
+        Return New XElement(N + "procEventoNFe", New XAttribute("versao", "1.00"), XDocument.Parse(XML_Evento).Descendants(N + "evento").First(),
+                            XDocument.Parse(XML_Resposta).Descendants(N + "retEvento").First()).ToString(SaveOptions.DisableFormatting)
+    End Function
 
     ''' <summary>The event of the note (envEvento) with its detail: the justification of a cancellation or the text of a correction letter.</summary>
     Public Shared Function Montar_XML_Evento(Evento As NFe_Eventos, Tipo As Tipo_Evento, UF As String, CNPJ As String,

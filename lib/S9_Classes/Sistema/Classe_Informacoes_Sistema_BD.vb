@@ -22,14 +22,9 @@ Public Class Classe_Informacoes_Sistema_BD
     ''' <summary>The version of the program started.</summary>
     Public ReadOnly Property Versao_Sistema As String
         Get
-            Return Programa_Iniciado().Version.ToString()
+            Return S9_Ambiente.Ambiente.Sistema.Programa_Iniciado().Version.ToString()
         End Get
     End Property
-
-    ''' <summary>The name and version of the program started (of this library when no program started it).</summary>
-    Public Shared Function Programa_Iniciado() As Reflection.AssemblyName
-        Return If(Reflection.Assembly.GetEntryAssembly(), GetType(Classe_Informacoes_Sistema_BD).Assembly).GetName()
-    End Function
 
     ''' <summary>The server of the connection.</summary>
     Public ReadOnly Property Servidor As String
