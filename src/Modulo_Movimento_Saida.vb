@@ -610,14 +610,15 @@ Public Module Modulo_Movimento_Saida
                 Avisar(Tela, "Este CF-e não foi cancelado.")
                 Exit Sub
             End If
-            If String.IsNullOrEmpty(CFe.XML_Autorizacao) Then
+            Dim XML = If(Cancelamento, CFe.XML_Cancelamento, CFe.XML_Autorizacao)
+            If String.IsNullOrEmpty(XML) Then
                 Avisar(Tela, "O XML deste CF-e não foi gravado.")
                 Exit Sub
             End If
-            Dim Popup As New System.Windows.Forms.FolderBrowserDialog With {.Description = "Pasta onde gravar o XML"}
-            If Popup.ShowDialog = System.Windows.Forms.DialogResult.Cancel OrElse Popup.SelectedPath = String.Empty Then Exit Sub
-            Dim Arquivo As String = IO.Path.Combine(Popup.SelectedPath, If(Cancelamento, "ADC", "AD") & CFe.Chave_Acesso & ".xml")
-            IO.File.WriteAllText(Arquivo, CFe.XML_Autorizacao, Text.Encoding.UTF8)
+            Dim Pasta = Classe_Movimento_NFe.Escolher_Pasta("Pasta onde gravar o XML")
+            If Pasta = "" Then Exit Sub
+            Dim Arquivo As String = IO.Path.Combine(Pasta, If(Cancelamento, "ADC", "AD") & CFe.Chave_Acesso & ".xml")
+            IO.File.WriteAllText(Arquivo, XML, Text.Encoding.UTF8)
             Tela.Exibir_Dialogo("Atenção", "Arquivo Exportado", Nothing, False, Nothing)
         Catch ex As Exception
             Tela.Exibir_Dialogo("Atenção", ex.Message, Nothing, False, Nothing)

@@ -50,6 +50,18 @@ Public Class SAT_Testes
     End Sub
 
     <Fact>
+    Public Sub Cancelamento_Do_CFe_Leva_A_Chave_E_O_Consumidor_Da_Venda()
+        Dim XML = XDocument.Parse(Classe_Movimento_SAT.Montar_XML_CFe_Cancelamento("35240511222333000181590000000000011234567890", "11.222.333/0001-81",
+                                                                                   "ASSINATURA", "7", "529.982.247-25"))
+        Dim Info = XML.Root.Element("infCFe")
+        Assert.Equal("CFeCanc", XML.Root.Name.LocalName)
+        Assert.Equal("CFe35240511222333000181590000000000011234567890", Info.Attribute("chCanc").Value)
+        Assert.Equal({"ide", "emit", "dest", "total", "infAdic"}, Info.Elements().Select(Function(E) E.Name.LocalName))
+        Assert.Equal({"11222333000181", "ASSINATURA", "007"}, Info.Element("ide").Elements().Select(Function(E) E.Value))
+        Assert.Equal("52998224725", Info.Element("dest").Element("CPF").Value)
+    End Sub
+
+    <Fact>
     Public Sub Troca_Do_Codigo_De_Ativacao_Confere_Os_Codigos()
         Dim Troca As New Classe_SAT_Trocar_Codigo_Ativacao With {.Codigo_Ativacao = "12345678"}
         Assert.Equal("Novo Codigo", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Troca.Validar()).Nome_Campo)

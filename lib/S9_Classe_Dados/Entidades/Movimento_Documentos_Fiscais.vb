@@ -136,6 +136,17 @@ Public Class Movimento_Documentos_Fiscais
         End Set
     End Property
 
+    ' The cancellation of a CF-e as the SAT returned it.
+    Private _XML_Cancelamento As String
+    Public Property XML_Cancelamento As String
+        Get
+            Return _XML_Cancelamento
+        End Get
+        Set(value As String)
+            SetProperty(_XML_Cancelamento, value)
+        End Set
+    End Property
+
     ''' <summary>The document (a fiscal coupon) was cancelled.</summary>
     Private _Documento_Cancelado As Boolean
     Public Property Documento_Cancelado As Boolean

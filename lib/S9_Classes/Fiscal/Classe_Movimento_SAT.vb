@@ -5,7 +5,8 @@ Imports S9_Excecao.Excecoes.Validacao
 
 ''' <summary>
 ''' The CF-e-SAT of a sale: the checks a sale must pass to be issued in the SAT (Valida_Movimento_SAT), the sending of
-''' the sale's CF-e (Montar_XML_CFe) to the device and the cancellation of its CF-e (Dispositivo_SAT). SAT_Ocorreu_Diferenca is raised when the
+''' the sale's CF-e (Montar_XML_CFe) to the device and the cancellation of its CF-e (Montar_XML_CFe_Cancelamento), each
+''' through the device (Dispositivo_SAT). SAT_Ocorreu_Diferenca is raised when the
 ''' total the device issued differs from the sale's.
 ''' </summary>
 Public Class Classe_Movimento_SAT
@@ -118,13 +119,13 @@ Public Class Classe_Movimento_SAT
             Dim XML = Montar_XML_CFe(Venda, Itens, Function(I) If(Dados.ContainsKey(I), Dados(I), Nothing), Ambiente.SAT.CNPJ_Desenvolvedor, CStr(Filial.SAT_Assinatura),
                                      Ambiente.Caixa_Atual.Codigo, CStr(Filial.CNPJ), CStr(Filial.IE), Pagamentos)
             Dim Codigo_Ativacao As String = Dispositivo.Controlador_Parametros_SAT.Codigo_Ativacao
-            Dim Parte = If(Await Threading.Tasks.Task.Run(Function() Dispositivo.Enviar_Dados_Venda(Codigo_Ativacao, XML)), "").Split("|"c)
-            Dim Valor = Function(I As Integer) If(Parte.Length > I, Parte(I), "")
+            Dim Resposta = If(Await Threading.Tasks.Task.Run(Function() Dispositivo.Enviar_Dados_Venda(Codigo_Ativacao, XML)), "")
+            Dim Valor = Campo_Resposta(Resposta)
             ' 06000: CF-e issued.
             Retorno_SAT = New Retorno With {.Codigo = Valor(1), .Mensagem = Valor(3), .houveErro = Valor(1) <> "06000",
                                             .Valor_CFe = Decimal.Parse(If(Valor(9) = "", "0", Valor(9)), Globalization.CultureInfo.InvariantCulture)}
             If Retorno_SAT.houveErro Then Throw New InvalidOperationException("O SAT não emitiu o CF-e: " & Valor(1) & " - " & Valor(3))
-            Dim CFe = Text.Encoding.UTF8.GetString(Convert.FromBase64String(Valor(6)))
+            Dim CFe = Arquivo_CFe(Resposta)
             Dim Documento_CFe = System.Xml.Linq.XDocument.Parse(CFe)
             Dim No = Function(Nome As String) If(Documento_CFe.Descendants().FirstOrDefault(Function(E) E.Name.LocalName = Nome)?.Value, "")
             Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
@@ -156,14 +157,9 @@ Public Class Classe_Movimento_SAT
         Dim Digitos = Function(Texto As String) JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(If(Texto, ""))
         Dim Texto2 = Function(V As Decimal) Math.Round(V, 2, MidpointRounding.AwayFromZero).ToString("0.00", Cultura)
         Dim Texto4 = Function(V As Decimal) V.ToString("0.00##", Cultura)
-        Dim Destinatario As New XElement("dest")
-        Dim Documento = Digitos(Venda.NFCE_Cupom_Documento_Cliente)
-        If Documento <> "" Then Destinatario.Add(New XElement(If(Documento.Length = 14, "CNPJ", "CPF"), Documento))
-        Dim Info As New XElement("infCFe", New XAttribute("versaoDadosEnt", "0.08"),
-            New XElement("ide", New XElement("CNPJ", Digitos(CNPJ_Software_House)), New XElement("signAC", If(Assinatura_AC, "")),
-                         New XElement("numeroCaixa", CInt(Val(Numero_Caixa)).ToString("000"))),
+        Dim Info As New XElement("infCFe", New XAttribute("versaoDadosEnt", "0.08"), Ide_CFe(CNPJ_Software_House, Assinatura_AC, Numero_Caixa),
             New XElement("emit", New XElement("CNPJ", Digitos(CNPJ_Emitente)), New XElement("IE", Digitos(IE_Emitente)), New XElement("indRatISSQN", "N")),
-            Destinatario)
+            Destinatario_CFe(Venda.NFCE_Cupom_Documento_Cliente))
         Dim Numero_Item As Integer = 0
         For Each Item In Itens
             Numero_Item += 1
@@ -212,17 +208,66 @@ Public Class Classe_Movimento_SAT
         Return New XElement("CFe", Info).ToString(SaveOptions.DisableFormatting)
     End Function
 
-    ''' <summary>Cancels the sale's CF-e in the device.</summary>
+    ''' <summary>The ide of a CF-e or of its cancellation: the software house's CNPJ and signature and the register's number.</summary>
+    Private Shared Function Ide_CFe(CNPJ_Software_House As String, Assinatura_AC As String, Numero_Caixa As String) As XElement
+        Return New XElement("ide", New XElement("CNPJ", JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(If(CNPJ_Software_House, ""))),
+                            New XElement("signAC", If(Assinatura_AC, "")), New XElement("numeroCaixa", CInt(Val(Numero_Caixa)).ToString("000")))
+    End Function
+
+    ''' <summary>The dest of a CF-e or of its cancellation: the consumer's CPF or CNPJ, when given.</summary>
+    Private Shared Function Destinatario_CFe(Documento_Consumidor As String) As XElement
+        Dim Documento = JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(If(Documento_Consumidor, ""))
+        Return New XElement("dest", If(Documento = "", Nothing, New XElement(If(Documento.Length = 14, "CNPJ", "CPF"), Documento)))
+    End Function
+
+    ''' <summary>
+    ''' The cancellation of a sale's CF-e as the SAT takes it (CFeCanc, layout 0.08): the CF-e's key ("CFe" and its 44
+    ''' digits), the software house and its signature, the register and the sale's consumer (the same CPF or CNPJ).
+    ''' </summary>
+    Public Shared Function Montar_XML_CFe_Cancelamento(Chave_CFe As String, CNPJ_Software_House As String, Assinatura_AC As String,
+                                                       Numero_Caixa As String, Documento_Consumidor As String) As String
+        Return New XElement("CFeCanc", New XElement("infCFe", New XAttribute("chCanc", "CFe" & Chave_CFe),
+            Ide_CFe(CNPJ_Software_House, Assinatura_AC, Numero_Caixa), New XElement("emit"), Destinatario_CFe(Documento_Consumidor),
+            New XElement("total"), New XElement("infAdic"))).ToString(SaveOptions.DisableFormatting)
+    End Function
+
+    ''' <summary>The device's answer "session|code|...|message|..." read field by field ("" past its end).</summary>
+    Private Shared Function Campo_Resposta(Resposta As String) As Func(Of Integer, String)
+        Dim Parte = If(Resposta, "").Split("|"c)
+        Return Function(I As Integer) If(Parte.Length > I, Parte(I), "")
+    End Function
+
+    ''' <summary>The CF-e (or its cancellation) the device returned, in Base64 in its answer's seventh field.</summary>
+    Private Shared Function Arquivo_CFe(Resposta As String) As String
+        Return Text.Encoding.UTF8.GetString(Convert.FromBase64String(Campo_Resposta(Resposta)(6)))
+    End Function
+
+    ''' <summary>
+    ''' Cancels the sale's CF-e in the device with its cancellation (Montar_XML_CFe_Cancelamento); cancelled (code 07000)
+    ''' the CF-e is recorded so, with the cancellation the device returned, which its export writes. Any other answer is
+    ''' kept in Retorno_SAT and thrown.
+    ''' </summary>
     Public Sub Cancelar()
         Mensagem = "Cancelando o CF-e"
         Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
         Dim CFe = Controlador_Movimento.Controlador_Documentos_Fiscais.Resumo_Documento("59")
         If CFe Is Nothing Then Throw New InvalidOperationException("Esta venda não tem CF-e emitido.")
-        Dim Resposta = SAT_Retorno_Associar_Assinatura.Ler(New Dispositivo_SAT().Cancelar_Ultima_Venda(CFe.Chave_Acesso, ""))
+        Dim Filial = Ambiente.Filial_Atual.Instancia
+        Dim XML = Montar_XML_CFe_Cancelamento(CFe.Chave_Acesso, Ambiente.SAT.CNPJ_Desenvolvedor, CStr(Filial.SAT_Assinatura), Ambiente.Caixa_Atual.Codigo,
+                                              Controlador_Movimento.Linha.NFCE_Cupom_Documento_Cliente)
+        Dim Resposta = New Dispositivo_SAT().Cancelar_Ultima_Venda("CFe" & CFe.Chave_Acesso, XML)
+        Dim Valor = Campo_Resposta(Resposta)
         ' 07000: CF-e cancelled.
-        Retorno_SAT = New Retorno With {.Codigo = Resposta.Codigo, .Mensagem = Resposta.Mensagem, .houveErro = Resposta.Codigo <> "07000"}
-        Mensagem = Resposta.Mensagem
-        If Retorno_SAT.houveErro Then Throw New InvalidOperationException("O SAT não cancelou o CF-e: " & Resposta.Codigo & " - " & Resposta.Mensagem)
+        Retorno_SAT = New Retorno With {.Codigo = Valor(1), .Mensagem = Valor(3), .houveErro = Valor(1) <> "07000"}
+        Mensagem = Valor(3)
+        If Retorno_SAT.houveErro Then Throw New InvalidOperationException("O SAT não cancelou o CF-e: " & Valor(1) & " - " & Valor(3))
+        Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+            Dim Documento = Contexto.Set(Of Movimento_Documentos_Fiscais)().Find(CFe.Ordem)
+            Documento.Documento_Cancelado = True
+            Documento.XML_Cancelamento = Arquivo_CFe(Resposta)
+            Contexto.SaveChanges()
+        End Using
+        CFe.Documento_Cancelado = True
     End Sub
 
     ''' <summary>
