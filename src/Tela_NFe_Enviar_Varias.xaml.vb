@@ -163,6 +163,14 @@ Public Class Tela_NFe_Enviar_Varias
     ''' Metodo que exporta o XML para uso do suporte
     ''' </summary>
     Private Async Sub Exporta_XML_Suporte()
+        Try
+            If Controlador.Item_Selecionado Is Nothing Then Throw New Exception("Selecione uma NF-e para exportar.")
+            If Controlador.Exporta_XML(S9_Ambiente.Enumerador.Movimento.NFe.Tipo_XML.Suporte) = "" Then Exit Sub
+            Gravar_Log_V2("Exportou XML para suporte da NF-e de sequência " & Controlador.Item_Selecionado.Sequencia)
+            Exibir_Dialogo("Atenção", "Arquivo exportado.", B_Enviar)
+        Catch ex As Exception
+            Exibir_Dialogo("Atenção", ex.Message, B_Enviar)
+        End Try
     End Sub
 
     Public Overloads Sub Exibir_Dialogo(ByVal Titulo As String, ByVal Mensagem As String, Optional ByVal Retorno_Foco As UIElement = Nothing, Optional ByVal Dialogo_Erro As Boolean = False)
@@ -615,6 +623,20 @@ Public Class Tela_NFe_Enviar_Varias
     ''' Botão para cancelar uma NF-e
     ''' </summary>
     Private Async Sub B_Cancelar_Click(sender As Object, e As RoutedEventArgs) Handles B_Cancelar.Click
+        Try
+            If Controlador.Item_Selecionado Is Nothing OrElse String.IsNullOrEmpty(Controlador.Item_Selecionado.Protocolo_Autorizacao) Then
+                Throw New Exception("Selecione uma NF-e autorizada para cancelar.")
+            End If
+            ' The note's movement is read and the cancellation screen works on its events, as the movement screen's does.
+            Await Controlador.Encontra_Movimento_Selecionado()
+            Dim Eventos = Controlador.Controlador_Movimento.Controlador_Documentos_Fiscais.Controlador_NFe_Eventos
+            Eventos.Tipo_Evento = S9_Ambiente.Enumerador.Movimento.NFe.Tipo_Evento.Cancelamento
+            Eventos.Controlador_Movimento = Controlador.Controlador_Movimento
+            _UC_Cancelar_NFe = New Tela_Cancelar_NFe(Controlador.Controlador_Movimento, Tela_Raiz, Tela_em_Si, Eventos.Tipo_Evento)
+            S9_Funcoes.Modulo_Animacoes.Exibir_Tela(_UC_Cancelar_NFe, Tela_Raiz, Tela_em_Si, True, 300, 0, True, Sub() Eventos.Encontra_NFe(Identificacao_Documento.NFe), Nothing, True, Nothing)
+        Catch ex As Exception
+            Exibir_Dialogo("Atenção", ex.Message, B_Cancelar)
+        End Try
     End Sub
 
     ''' <summary>

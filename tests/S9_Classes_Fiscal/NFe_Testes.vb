@@ -167,6 +167,16 @@ Public Class NFe_Testes
     End Sub
 
     <Fact>
+    Public Sub Envio_Em_Lote_Lista_Os_Movimentos_Sem_Nota_Antes_Das_Notas()
+        Dim Lidas = Consultas_Traduzidas_Testes.Comandos(Sub() Call New Classe_Movimento_NFe(S9_Ambiente.Enumerador.Movimento.Tipo_Movimento.Saida).Executa_Pesquisa_NFe())
+        ' The movements of operations that issue notes and have none yet, then the notes.
+        Assert.Equal(2, Lidas.Count)
+        Assert.Contains("[Permite_Nota] = 1", Lidas(0))
+        Assert.Contains("NOT EXISTS", Lidas(0))
+        Assert.Contains("FROM [dbo].[View_Movimento_Resumo_NFe]", Lidas(1))
+    End Sub
+
+    <Fact>
     Public Sub Nota_Complementar_Refere_A_Nota_De_Origem()
         Dim Nota As New View_Movimento_Resumo_NFe With {.Modelo = "55", .Serie = "1", .Numero = 14, .Tipo_Movimento = "S", .Data_Emissao = New Date(2024, 5, 2)}
         Dim Origem As String = "35240512345678000195550010000000121000000017"

@@ -244,10 +244,46 @@ Public Class Classe_Movimento_NFe
 #End Region
 
 #Region "Pesquisa"
-    ''' <summary>Searches the notes of the direction and model within the filters, newest first.</summary>
+    ''' <summary>
+    ''' Searches the notes of the direction and model within the filters, newest first, after the movements of the
+    ''' filters whose note is not generated yet (Movimentos_Sem_Nota).
+    ''' </summary>
     Public Sub Executa_Pesquisa_NFe()
-        Executa_Pesquisa(Monta_Query_Pro(Contexto_Lista), 1, True)
+        Inicia_Lista_Nao_Editavel(Movimentos_Sem_Nota(), Sem_Notificacao:=True)
+        Executa_Pesquisa(Monta_Query_Pro(Contexto_Lista), 1, True, Acrescentar:=True)
     End Sub
+
+    ''' <summary>
+    ''' The movements of the direction and of the current branch, within the filters (period by the movement's date,
+    ''' customer), whose operation issues notes and that have no note of the model yet, newest first, each as a note to
+    ''' generate (Ordem 0): the sending generates it.
+    ''' </summary>
+    Private Function Movimentos_Sem_Nota() As List(Of View_Movimento_Resumo_NFe)
+        Dim Direcao As String = If(_Tipo_Movimento = Tipo_Movimento.Entrada, "E", "S")
+        Dim Modelo_Nota As String = Modelo
+        Dim Filial As Integer = CInt(Ambiente.Filial_Atual.Instancia.Ordem)
+        Dim Com_Nota = Contexto_Lista.Set(Of View_Movimento_Resumo_NFe)().Where(Function(N) N.Modelo = Modelo_Nota).Select(Function(N) N.Ordem_Movimento)
+        Dim Emitem_Nota = Contexto_Lista.Set(Of Operacoes)().Where(Function(O) O.Permite_Nota).Select(Function(O) O.Ordem)
+        Dim Consulta = From M In Contexto_Lista.Set(Of Movimento)() Join P In Contexto_Lista.Set(Of View_Movimento_Pesquisa)() On P.Ordem_Movimento Equals M.Ordem
+                       Where M.Entrada_Saida = Direcao AndAlso M.Ordem_Filial = Filial AndAlso Not M.Apagado AndAlso Not M.Invalido AndAlso
+                             Emitem_Nota.Contains(P.Ordem_Operacao) AndAlso Not Com_Nota.Contains(M.Ordem)
+                       Select M, P.Nome
+        Dim F = Controlador_Filtro
+        If F.Data_Inicio.HasValue Then
+            Dim Inicio As Date = F.Data_Inicio.Value.Date
+            Consulta = Consulta.Where(Function(L) L.M.Data >= Inicio)
+        End If
+        If F.Data_Fim.HasValue Then
+            Dim Fim As Date = F.Data_Fim.Value.Date.AddDays(1)
+            Consulta = Consulta.Where(Function(L) L.M.Data < Fim)
+        End If
+        Dim Cli_For As Integer = CInt(Val(If(F.Detalhe_Cli_For.Valor_Salvar, 0)))
+        If Cli_For <> 0 Then Consulta = Consulta.Where(Function(L) L.M.Ordem_Cli_For = Cli_For)
+        Return Consulta.OrderByDescending(Function(L) L.M.Sequencia).AsEnumerable().
+            Select(Function(L) New View_Movimento_Resumo_NFe With {.Ordem_Movimento = L.M.Ordem, .Modelo = Modelo_Nota, .Sequencia = L.M.Sequencia, .Tipo_Movimento = Direcao,
+                                                                 .Data_Emissao = L.M.Data, .Ordem_Cli_For = L.M.Ordem_Cli_For, .Nome_Cli_For = L.Nome,
+                                                                 .Valor_Total = L.M.Preco_Final_Somado, .Ordem_Filial = Filial, .Situacao = ""}).ToList()
+    End Function
 
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
         Dim Direcao As String = If(_Tipo_Movimento = Tipo_Movimento.Entrada, "E", "S")
@@ -278,20 +314,25 @@ Public Class Classe_Movimento_NFe
     Public Function Encontra_Movimento_Selecionado() As Task
         Return Task.Run(Sub()
                             If Item_Selecionado Is Nothing Then Throw New InvalidOperationException("Selecione uma NF-e.")
-                            Dim Controlador As Classe_Movimento = If(_Tipo_Movimento = Tipo_Movimento.Entrada,
-                                                                     CType(New Classe_Movimento_Entrada_Tela_Entrada(), Classe_Movimento),
-                                                                     New Classe_Movimento_Saida_Tela_Saida())
-                            If Not Controlador.Acha1(Item_Selecionado.Ordem_Movimento) Then Throw New InvalidOperationException("O movimento da NF-e não foi encontrado.")
-                            Controlador_Movimento = Controlador
+                            Controlador_Movimento = Ler_Movimento(Item_Selecionado)
                         End Sub)
+    End Function
+
+    ''' <summary>The movement of a note (an entry's or an exit's), read with its items and operation.</summary>
+    Private Function Ler_Movimento(Nota As View_Movimento_Resumo_NFe) As Classe_Movimento
+        Dim Entrada As Boolean = If(String.IsNullOrEmpty(Nota.Tipo_Movimento), _Tipo_Movimento = Tipo_Movimento.Entrada, Nota.Tipo_Movimento = "E")
+        Dim Controlador As Classe_Movimento = If(Entrada, CType(New Classe_Movimento_Entrada_Tela_Entrada(), Classe_Movimento), New Classe_Movimento_Saida_Tela_Saida())
+        If Not Controlador.Acha1(Nota.Ordem_Movimento) Then Throw New InvalidOperationException("O movimento da NF-e não foi encontrado.")
+        Return Controlador
     End Function
 #End Region
 
 #Region "SEFAZ"
     ''' <summary>
-    ''' Sends the selected notes (or the current one) to the SEFAZ; Somente_Exportar only marks them as exported to an
-    ''' external program ("X") with their XML written. The errors go to Lista_Erros, one per note; Terminou_Enviar is
-    ''' raised at the end, both on the caller's (the screen's) thread.
+    ''' Sends the selected notes (or the current one) to the SEFAZ, each generated again from its movement first
+    ''' (Gerar_NFe_Movimento); Somente_Exportar only marks them as exported to an external program ("X") with their XML
+    ''' written. A failure is kept in the note (E) and in Lista_Erros, one per note; Terminou_Enviar is raised at the
+    ''' end, both on the caller's (the screen's) thread.
     ''' </summary>
     Public Async Function Enviar_NFe_Selecionadas(Somente_Exportar As Boolean, Pasta_Exportacao As String) As Task
         ' The exit date is asked before the sending starts: its handler opens a window, which only the screen's thread can.
@@ -301,19 +342,24 @@ Public Class Classe_Movimento_NFe
                             Dim Notas = If(Lista_Selecionada.Count > 0, Lista_Selecionada.ToList(), If(Item_Selecionado Is Nothing, New List(Of View_Movimento_Resumo_NFe), New List(Of View_Movimento_Resumo_NFe) From {Item_Selecionado}))
                             For Each Nota In Notas
                                 Mensagem = "Enviando NF-e de sequência " & Nota.Sequencia
+                                Dim Gerada As View_Movimento_Resumo_NFe = Nota
                                 Try
                                     If Nota.Situacao = "A" Then Throw New InvalidOperationException("A NF-e já está autorizada.")
-                                    If String.IsNullOrEmpty(Nota.XML_NFe) Then Throw New S9_Excecao.Excecoes.NFe.Sem_XML_Para_Deserializar()
+                                    Controlador_Movimento = Ler_Movimento(Nota)
+                                    Gerar_NFe_Movimento(_Identificacao_Documento)
+                                    Gerada = Linha
                                     If Somente_Exportar Then
-                                        If Not String.IsNullOrEmpty(Pasta_Exportacao) Then File.WriteAllText(Path.Combine(Pasta_Exportacao, Nota.Chave_Acesso & "-nfe.xml"), Nota.XML_NFe)
-                                        Gravar_Situacao(Nota, "X", "Exportada para envio por programa externo.")
+                                        If Not String.IsNullOrEmpty(Pasta_Exportacao) Then File.WriteAllText(Path.Combine(Pasta_Exportacao, Gerada.Chave_Acesso & "-nfe.xml"), Gerada.XML_NFe)
+                                        Gravar_Situacao(Gerada, "X", "Exportada para envio por programa externo.")
                                     Else
-                                        Enviar_Autorizacao(Nota)
+                                        Enviar_Autorizacao(Gerada)
                                     End If
                                 Catch ex As Exception
                                     Erros.Add("Sequência " & Nota.Sequencia & ": " & ex.Message)
+                                    If Gerada.Ordem <> 0 Then Gravar_Situacao(Gerada, "E", ex.Message)
                                     RaiseEvent Erro(ex)
                                 End Try
+                                Nota.Situacao = Gerada.Situacao
                             Next
                         End Sub)
         For Each Erro_Nota In Erros
