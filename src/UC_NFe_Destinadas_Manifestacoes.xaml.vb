@@ -132,10 +132,14 @@ Partial Public Class UC_NFe_Destinadas_Manifestacoes
         Buscar_Registros()
     End Sub
 
-    Private Sub B_Enviar_Manifestacao_Click(sender As Object, e As RoutedEventArgs) Handles B_Enviar_Manifestacao.Click
+    Private Async Sub B_Enviar_Manifestacao_Click(sender As Object, e As RoutedEventArgs) Handles B_Enviar_Manifestacao.Click
         ' The event type is always Ciencia_da_Operação, whatever the note's current status.
         Controlador.Controlador_Eventos.Evento_Manifestacao_Destinatario = Enumerador.Movimento.NFe.Tipo_Evento.Ciencia_da_Operação
         Controlador.Controlador_Eventos.Nova_Linha()
+        ' The event is built and sent to the SEFAZ; its answer (or why it was not sent) is told.
+        Dim Mensagem = New S9_Fiscal.Manifestacao().Gerar_XML(Controlador)
+        If Mensagem = "" Then Mensagem = Await Controlador.Enviar_Manifestacao()
+        Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Atenção", Mensagem, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, B_Enviar_Manifestacao)
     End Sub
 
 #End Region

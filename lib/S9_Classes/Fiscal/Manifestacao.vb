@@ -1,12 +1,14 @@
 Imports System.Xml.Linq
 Imports S9_Ambiente
+Imports S9_Ambiente.Enumerador.Movimento.NFe
 Imports S9_Classes
 
 Namespace Global.S9_Fiscal
 
     ''' <summary>
     ''' The recipient's manifestation of an NF-e addressed to the branch: Gerar_XML builds the event (envEvento, for the
-    ''' National Environment, cOrgao 91) of the kind chosen for the current note and keeps it in the event's row.
+    ''' National Environment, cOrgao 91) of the kind chosen for the current note (an operation not carried out with its
+    ''' justification, 15 to 255 characters), signs it with the branch's certificate and keeps it in the event's row.
     ''' </summary>
     Public Class Manifestacao
 
@@ -18,8 +20,12 @@ Namespace Global.S9_Fiscal
             If Eventos.Linha Is Nothing Then Eventos.Nova_Linha()
             Dim Filial = Ambiente.Filial_Atual.Instancia
             Dim N As XNamespace = Classe_Movimento_NFe.Namespace_NFe
-            Dim Codigo As String = CInt(Eventos.Evento_Manifestacao_Destinatario).ToString()
-            Eventos.Linha.Xml_Evento = New XElement(N + "envEvento", New XAttribute("versao", "1.00"),
+            Dim Evento = Eventos.Evento_Manifestacao_Destinatario
+            Dim Codigo As String = CInt(Evento).ToString()
+            Dim Justificativa As String = If(Eventos.Justificativa, "").Trim()
+            Dim Nao_Realizada As Boolean = Evento = Tipo_Evento.Operacao_nao_Realizada
+            If Nao_Realizada AndAlso (Justificativa.Length < 15 OrElse Justificativa.Length > 255) Then Return "A justificativa deve ter de 15 a 255 caracteres."
+            Dim XML = New XDocument(New XElement(N + "envEvento", New XAttribute("versao", "1.00"),
                 New XElement(N + "idLote", "1"),
                 New XElement(N + "evento", New XAttribute("versao", "1.00"),
                     New XElement(N + "infEvento", New XAttribute("Id", "ID" & Codigo & Nota.Chave_NFe & "01"),
@@ -32,7 +38,13 @@ Namespace Global.S9_Fiscal
                         New XElement(N + "nSeqEvento", "1"),
                         New XElement(N + "verEvento", "1.00"),
                         New XElement(N + "detEvento", New XAttribute("versao", "1.00"),
-                            New XElement(N + "descEvento", "Ciencia da Operacao"))))).ToString()
+                            New XElement(N + "descEvento", Classe_NFe_Destinadas_Notas_Eventos.Eventos_Manifestacao(Evento)),
+                            If(Nao_Realizada, New XElement(N + "xJust", Justificativa), Nothing))))))
+            Try
+                Eventos.Linha.Xml_Evento = Classe_Movimento_NFe.Assinar_Filial(XML, "infEvento")
+            Catch ex As InvalidOperationException
+                Return ex.Message
+            End Try
             Return ""
         End Function
 
