@@ -409,9 +409,13 @@ Public Class Classe_Movimento_NFe
         End Try
     End Sub
 
-    ''' <summary>Saves a note refused by the SEFAZ with its answer, so it can be looked at (E-mail of the error).</summary>
+    ''' <summary>
+    ''' Sends a note the SEFAZ did not authorise, with its error and XML, to the support of the program's maker
+    ''' (Classe_Envio_Erros), to be looked at; the failure of the sending is thrown.
+    ''' </summary>
     Public Function Enviar_Documento_Com_Erro_Por_Email(Nota As View_Movimento_Resumo_NFe) As Task
-        Return Task.Run(Sub() Gravar_Situacao(Nota, "E", Nota.Mensagem_Retorno))
+        Return Task.Run(Function() New Classe_Envio_Erros().Envia_Erros("NF-e " & Nota.Chave_Acesso & ", sequência " & Nota.Sequencia & ": " &
+                                                                        Nota.Mensagem_Retorno & vbNewLine & Nota.XML_NFe, Nothing))
     End Function
 
     Private Sub Gravar_Situacao(Nota As View_Movimento_Resumo_NFe, Situacao As String, Mensagem_Retorno As String)
