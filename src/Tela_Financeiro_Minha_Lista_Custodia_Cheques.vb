@@ -116,8 +116,7 @@ Partial Public Class Tela_Financeiro_Minha_Lista_Custodia_Cheques
             '-----------------------------------------------------------------------------------------------------------------------------------------------------------
             ' Valida abertura do popup
             '-----------------------------------------------------------------------------------------------------------------------------------------------------------
-            If MyBase.Controlador.Lista_Selecionados.Where(Function(F) Not {JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Financeiro.Situacao_Conta.Em_Aberto),
-                                                                             JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Financeiro.Situacao_Conta.Devolvido)}.Contains(F.Situacao)).Count > 0 Then
+            If Not S9_Classes.Classe_Financeiro_Contas_Manutencao_Desconto_Custodia_v2.Abertas_Ou_Devolvidas(MyBase.Controlador.Lista_Selecionados) Then
                 ' Reached when any selected account has a Situacao other than the open or returned
                 ' codes. One such account blocks the whole selection, and the panel does not open.
                 S9_Funcoes.Dialogo.Exibir(Me.Tela_Raiz,

@@ -165,11 +165,10 @@ Partial Public Class Tela_Financeiro_Minha_Lista_Desconto_Cheques_Duplicatas
                                "Selecione ao menos uma fatura ou cheque para fazer a baixa.",
                                Botao_Focado:=Me.B_Receber)
             Else
-                ' Situacao holds a code, so the allowed values go through Ler_Codigo. Every
+                ' Situacao holds a code as text, compared as the column holds it. Every
                 ' selected account must be Em_Aberto or Devolvido, and one other value blocks the
                 ' whole action.
-                If (Me.Controlador.Lista_Selecionados.Where(Function(F) Not {Ler_Codigo(Enumerador.Financeiro.Situacao_Conta.Em_Aberto),
-                                                                              Ler_Codigo(Enumerador.Financeiro.Situacao_Conta.Devolvido)}.Contains(F.Situacao)).Count > 0) Then
+                If Not Classe_Financeiro_Contas_Manutencao_Desconto_Custodia_v2.Abertas_Ou_Devolvidas(Me.Controlador.Lista_Selecionados) Then
 
                     Dialogo.Exibir(Me.Tela_Raiz,
                                    Me.Tela_Em_Si,
@@ -180,10 +179,10 @@ Partial Public Class Tela_Financeiro_Minha_Lista_Desconto_Cheques_Duplicatas
                     ' The type check applies only when Tela_Origem is Custodia. From any other
                     ' origin, every type passes.
                     If (Me.Controlador_Dados.Tela_Origem = Enumerador.Financeiro.Tela_De_Origem.Custodia) Then
-                        If (Me.Controlador.Lista_Selecionados.Where(Function(F) Not {Ler_Codigo(Enumerador.Financeiro.Tipos_Conta.Cheque),
-                                                                                      Ler_Codigo(Enumerador.Financeiro.Tipos_Conta.Duplicata),
-                                                                                      Ler_Codigo(Enumerador.Financeiro.Tipos_Conta.Carnê),
-                                                                                      Ler_Codigo(Enumerador.Financeiro.Tipos_Conta.Carteira)}.Contains(F.Tipo_Conta)).Count > 0) Then
+                        If (Me.Controlador.Lista_Selecionados.Where(Function(F) Not {Classe_Financeiro_Contas_Filtros_v2.Codigo(Enumerador.Financeiro.Tipos_Conta.Cheque),
+                                                                                      Classe_Financeiro_Contas_Filtros_v2.Codigo(Enumerador.Financeiro.Tipos_Conta.Duplicata),
+                                                                                      Classe_Financeiro_Contas_Filtros_v2.Codigo(Enumerador.Financeiro.Tipos_Conta.Carnê),
+                                                                                      Classe_Financeiro_Contas_Filtros_v2.Codigo(Enumerador.Financeiro.Tipos_Conta.Carteira)}.Contains(F.Tipo_Conta)).Count > 0) Then
                             Dialogo.Exibir(Me.Tela_Raiz,
                                            Me.Tela_Em_Si,
                                            "Atenção",

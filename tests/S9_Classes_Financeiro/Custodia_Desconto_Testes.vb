@@ -25,6 +25,13 @@ Public Class Custodia_Desconto_Testes
         Assert.Throws(Of Campo_Incorreto)(Sub() Controlador.Validar_Dados())
     End Sub
 
+    <Fact>
+    Public Sub Custodia_E_Desconto_Aceitam_Somente_Contas_Abertas_Ou_Devolvidas()
+        Dim Conta = Function(Situacao As Situacao_Conta) CType(New View_Financeiro_Contas_Busca With {.Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao)}, IFinanceiro_Contas)
+        Assert.True(Classe_Financeiro_Contas_Manutencao_Desconto_Custodia_v2.Abertas_Ou_Devolvidas({Conta(Situacao_Conta.Em_Aberto), Conta(Situacao_Conta.Devolvido)}))
+        Assert.False(Classe_Financeiro_Contas_Manutencao_Desconto_Custodia_v2.Abertas_Ou_Devolvidas({Conta(Situacao_Conta.Em_Aberto), Conta(Situacao_Conta.Aberto_Descontado)}))
+    End Sub
+
     Private Shared Function Cheques_Escolhidos(ParamArray Valores() As Decimal) As List(Of IFinanceiro_Contas)
         Return Valores.Select(Function(V, I) CType(New View_Financeiro_Contas_Busca With {.Ordem = I + 1, .Valor_Total = V}, IFinanceiro_Contas)).ToList()
     End Function

@@ -35,6 +35,12 @@ Public Class Classe_Financeiro_Contas_Manutencao_Desconto_Custodia_v2
         Return If(Detalhe.Valor_Salvar Is Nothing OrElse Not IsNumeric(Detalhe.Valor_Salvar), 0, CInt(Detalhe.Valor_Salvar))
     End Function
 
+    ''' <summary>True when every account chosen is open or returned (Situacao as Financeiro_Contas holds it), the accounts a bank takes.</summary>
+    Public Shared Function Abertas_Ou_Devolvidas(Contas As IEnumerable(Of IFinanceiro_Contas)) As Boolean
+        Dim Situacoes = {Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto), Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Devolvido)}
+        Return Contas.All(Function(C) Situacoes.Contains(C.Situacao))
+    End Function
+
     ''' <summary>
     ''' Raises the exception of the first thing missing: the bank (Fornecedor), its account (Conta Bancária), charges
     ''' not below zero nor above the value sent (Taxa), the plan of accounts of the charges when there are charges.
