@@ -26,10 +26,11 @@ Public Class Classe_Financeiro_Contas_Manutencao_Desconto_Cheques_Duplicatas_v2
 
     ''' <summary>
     ''' Discounts the titles chosen at the bank (Validar_Dados first): they become open discounted accounts of the
-    ''' bank and its charges a payable. True when they were written. Abrir_Modal_Senha is the screen's concern.
+    ''' bank and its charges a payable, and what the bank pays for them (the payment screen's Formas_Recebimento_Pagamento)
+    ''' is written as its settlement with its bank entry. True when they were written. Abrir_Modal_Senha is the screen's concern.
     ''' </summary>
     Public Overrides Function Receber(clientes_Select As IEnumerable, Optional Abrir_Modal_Senha As Boolean = False) As Task(Of Boolean)
-        Return Enviar_Ao_Banco(clientes_Select, Situacao_Conta.Aberto_Descontado, "Tarifa de desconto de títulos")
+        Return Enviar_Ao_Banco(clientes_Select, Situacao_Conta.Aberto_Descontado, "Tarifa de desconto de títulos", Formas_Recebimento_Pagamento)
     End Function
 
     ''' <summary>Clears the discount being typed (bank, account, charges, simulation).</summary>

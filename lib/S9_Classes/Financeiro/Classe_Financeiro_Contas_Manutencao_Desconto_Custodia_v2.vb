@@ -56,18 +56,23 @@ Public Class Classe_Financeiro_Contas_Manutencao_Desconto_Custodia_v2
 
     ''' <summary>
     ''' Sends the accounts given to the bank: each takes the situation Situacao, the bank as its custody/discount
-    ''' supplier and the bank account; the charges become a payable to the bank due on Data_Quitacao. One save.
+    ''' supplier and the bank account; the charges become a payable to the bank due on Data_Quitacao. With Formas (what
+    ''' the bank pays, typed on the payment screen; checked by Confirmar_Recebimento) its settlement is written too, with
+    ''' what it takes and gives besides its forms (Gravar_Lancamentos: the bank entry of the amount paid into the bank
+    ''' account). One transaction.
     ''' </summary>
-    Protected Function Enviar_Ao_Banco(Contas As IEnumerable, Situacao As Situacao_Conta, Descricao_Tarifa As String) As Task(Of Boolean)
+    Protected Function Enviar_Ao_Banco(Contas As IEnumerable, Situacao As Situacao_Conta, Descricao_Tarifa As String,
+                                       Optional Formas As Classe_Formas_Recebimento_Pagamento_v2 = Nothing) As Task(Of Boolean)
         Dim Ordens = Contas.Cast(Of IFinanceiro_Contas)().Select(Function(C) C.Ordem).ToList()
         Valor_Total = Contas.Cast(Of IFinanceiro_Contas)().Sum(Function(C) C.Valor_Total)
         Validar_Dados()
+        If Formas IsNot Nothing Then Formas.Confirmar_Recebimento(True)
         Dim Fornecedor = Ordem(Detalhe_Cli_For), Conta_Bancaria = Ordem(Detalhe_Conta_Bancaria), Plano = Ordem(Detalhe_Plano_Contas3_Conta_Pagar)
         Dim Codigo_Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao)
         Dim Data = If(Data_Quitacao, Date.Today)
         Return Task.Run(
             Function()
-                Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+                Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID), Transacao = Contexto.Database.BeginTransaction()
                     Dim Enviadas = Contexto.Set(Of Financeiro_Contas)().Where(Function(C) Ordens.Contains(C.Ordem)).ToList()
                     If Enviadas.Count = 0 Then Return False
                     For Each Conta In Enviadas
@@ -84,6 +89,13 @@ Public Class Classe_Financeiro_Contas_Manutencao_Desconto_Custodia_v2
                             .Valor_Base = Valor_Taxa_Reais, .Valor_Total = Valor_Taxa_Reais, .Tela_Origem = Tela_Origem.ToString()})
                     End If
                     Contexto.SaveChanges()
+                    If Formas IsNot Nothing Then
+                        If Formas.Linha.Ordem_Cli_For = 0 Then Formas.Linha.Ordem_Cli_For = Fornecedor
+                        Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Add(Formas.Linha)
+                        Contexto.SaveChanges()
+                        Formas.Gravar_Lancamentos(Contexto, Fornecedor, Enviadas(0).Ordem_Filial, Data, If(Descricao_Historico, Descricao_Tarifa))
+                    End If
+                    Transacao.Commit()
                 End Using
                 Return True
             End Function)
