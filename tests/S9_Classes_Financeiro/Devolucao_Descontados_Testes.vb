@@ -13,7 +13,7 @@ Public Class Devolucao_Descontados_Testes
                                         .Situacao = Codigo(Situacao_Conta.Aberto_Descontado), .Ordem_Fornecedor_Custodia_Desconto = 90},
             New Financeiro_Contas With {.Ordem = 12, .Ordem_Cli_For = 8, .Ordem_Filial = 1, .Valor_Total = 300D, .Situacao = Codigo(Situacao_Conta.Aberto_Descontado)}}
 
-        Dim Reabertas = Classe_Financeiro_Contas_Manutencao_Devolucoes_Descontados_v2.Devolver_Titulos(Titulos, 8D, 4D, New Date(2026, 6, 20), "", Tela_De_Origem.Devolucao_Recebimento)
+        Dim Reabertas = Classe_Financeiro_Contas_Manutencao_Devolucoes_Descontados_v2.Devolver_Titulos(Titulos, 8D, 4D, New Date(2026, 6, 20), "", Tela_De_Origem.Devolucao_Recebimento, 40)
 
         Assert.All(Titulos, Sub(T) Assert.Equal(Codigo(Situacao_Conta.Devolvido), T.Situacao))
         Assert.Equal({7, 8}, Reabertas.Select(Function(C) C.Ordem_Cli_For))
@@ -24,6 +24,7 @@ Public Class Devolucao_Descontados_Testes
         Assert.All(Reabertas, Sub(C)
                                   Assert.Equal({Codigo(Pagar_Receber.Receber), Codigo(Situacao_Conta.Em_Aberto)}, {C.Pagar_Receber, C.Situacao})
                                   Assert.Equal(New Date(2026, 6, 20), C.Data_Vencimento.Value)
+                                  Assert.Equal(40, C.Ordem_Formas_Recebimento_Pagamento_Origem)
                               End Sub)
         Assert.Equal({"Fatura 1", 4}, {CObj(Reabertas(0).Descricao), CObj(Reabertas(0).Ordem_Plano_Contas3)})
     End Sub

@@ -313,7 +313,9 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
     ''' what was paid, the accounts the settlement made (the rest of one paid in part, its cheques, card slips and
     ''' installments, the change kept as credit) and the settlement are deleted, and what else it wrote is reversed
     ''' (Classe_Formas_Recebimento_Pagamento_v2.Desfazer_Lancamentos: the credit it used given back, its credit, tab and
-    ''' bank entries deleted, the unidentified bank entries it took in unidentified again). Raises Campo_Incorreto when
+    ''' bank entries deleted, the unidentified bank entries it took in unidentified again); a title it returned to its
+    ''' bank's debtor (Devolvido, with a custody/discount supplier) goes back to the bank: discounted when it was paid in
+    ''' full (DESCONTADO), else in custody. Raises Campo_Incorreto when
     ''' the account was not settled or when an account or entry the settlement made was settled since.
     ''' </summary>
     Public Sub Desefetivar()
@@ -331,13 +333,14 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
             Classe_Formas_Recebimento_Pagamento_v2.Desfazer_Lancamentos(Contexto, Registro, True)
             Contas.RemoveRange(Geradas)
             For Each Conta In Contas.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento = Registro).ToList()
+                Dim No_Banco = Conta.Situacao = Codigo(Situacao_Conta.Devolvido) AndAlso Conta.Ordem_Fornecedor_Custodia_Desconto <> 0
                 Conta.Valor_Pago -= Conta.Valor_Total_Cobrado
                 Conta.Valor_Total_Cobrado = 0
                 Conta.Valor_Juros = 0
                 Conta.Valor_Multa = 0
                 Conta.Valor_Desconto = 0
                 Conta.Data_Pagamento = Nothing
-                Conta.Situacao = Aberto
+                Conta.Situacao = If(No_Banco, Codigo(If(Conta.Valor_Pago >= Conta.Valor_Total, Situacao_Conta.DESCONTADO, Situacao_Conta.EM_CUSTODIA)), Aberto)
                 Conta.Ordem_Formas_Recebimento_Pagamento = 0
             Next
             Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)().RemoveRange(

@@ -31,12 +31,13 @@ Public Class Classe_Financeiro_Contas_Manutencao_Devolucoes_Descontados_v2
         Dim Juros = Valor_Juros_Reais, Taxas = Valor_Taxa_Reais, Descricao = Descricao_Historico
         Dim Data = If(Formas_Recebimento_Pagamento.Data_Recebimento_Pagamento, Date.Today)
         If Not Await MyBase.Receber(clientes_Select, Abrir_Modal_Senha) Then Return False
+        Dim Registro = Formas_Recebimento_Pagamento.Linha.Ordem
         Await Task.Run(
             Sub()
                 Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
                     Dim Titulos = Contexto.Set(Of Financeiro_Contas)().Where(Function(C) Ordens.Contains(C.Ordem)).ToList().
                         OrderBy(Function(C) Ordens.IndexOf(C.Ordem)).ToList()
-                    Contexto.Set(Of Financeiro_Contas)().AddRange(Devolver_Titulos(Titulos, Juros, Taxas, Data, Descricao, Tela_Origem))
+                    Contexto.Set(Of Financeiro_Contas)().AddRange(Devolver_Titulos(Titulos, Juros, Taxas, Data, Descricao, Tela_Origem, Registro))
                     Contexto.SaveChanges()
                 End Using
             End Sub)
@@ -45,10 +46,11 @@ Public Class Classe_Financeiro_Contas_Manutencao_Devolucoes_Descontados_v2
 
     ''' <summary>
     ''' The titles given become returned (Devolvido) and each is charged again to its debtor: an open receivable of its
-    ''' value with its share of Juros and Taxas, due on Data, on the title's account and related to it.
+    ''' value with its share of Juros and Taxas, due on Data, on the title's account and related to it, made by the
+    ''' return's payment Ordem_Registro (undoing that payment takes them away).
     ''' </summary>
     Public Shared Function Devolver_Titulos(Titulos As IList(Of Financeiro_Contas), Juros As Decimal, Taxas As Decimal, Data As Date,
-                                            Descricao As String, Origem As Tela_De_Origem) As List(Of Financeiro_Contas)
+                                            Descricao As String, Origem As Tela_De_Origem, Ordem_Registro As Integer) As List(Of Financeiro_Contas)
         Dim Valores = Titulos.Select(Function(T) T.Valor_Total).ToList()
         Dim Partes_Juros = Classe_Financeiro_Contas_Manutencao_Devolucoes_Depositados_v2.Ratear(Juros, Valores)
         Dim Partes_Taxas = Classe_Financeiro_Contas_Manutencao_Devolucoes_Depositados_v2.Ratear(Taxas, Valores)
@@ -63,7 +65,7 @@ Public Class Classe_Financeiro_Contas_Manutencao_Devolucoes_Descontados_v2
                 .Ordem_Filial = Titulo.Ordem_Filial, .Ordem_Plano_Contas3 = Titulo.Ordem_Plano_Contas3, .Ordem_Financeiro_Relacao = Titulo.Ordem,
                 .Cheque_Numero = Titulo.Cheque_Numero, .Data_Emissao = Data, .Data_Vencimento = Data, .Valor_Base = Titulo.Valor_Total,
                 .Valor_Juros = Partes_Juros(I), .Valor_Taxa = Partes_Taxas(I), .Valor_Total = Titulo.Valor_Total + Partes_Juros(I) + Partes_Taxas(I),
-                .Tela_Origem = Codigo(Origem)})
+                .Tela_Origem = Codigo(Origem), .Ordem_Formas_Recebimento_Pagamento_Origem = Ordem_Registro})
         Next
         Return Reabertas
     End Function
