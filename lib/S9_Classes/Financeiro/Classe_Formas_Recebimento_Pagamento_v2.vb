@@ -221,12 +221,25 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
         Avisar_Totais()
     End Sub
 
-    ''' <summary>Settles the accounts given: each becomes an account of the list, by its total and due date.</summary>
+    ''' <summary>
+    ''' Settles the accounts given: each becomes an account of the list, by what it still has open (its total less what
+    ''' was paid of an open one, Financeiro_Contas.Valor_Pago, as a bank entry identified pays it in part) and its due date.
+    ''' </summary>
     Public Sub Insere_Conta_Forma_Pagamento(Contas As IEnumerable)
-        For Each Conta As IFinanceiro_Contas In Contas
+        Dim Lista = Contas.Cast(Of IFinanceiro_Contas)().ToList()
+        Dim Ordens = Lista.Select(Function(C) C.Ordem).ToList()
+        Dim Pagos As New Dictionary(Of Integer, Decimal)
+        If Not String.IsNullOrWhiteSpace(Conexao) AndAlso Ordens.Count > 0 Then
+            Dim Aberto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
+            Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+                Pagos = Contexto.Set(Of Financeiro_Contas)().Where(Function(C) Ordens.Contains(C.Ordem) AndAlso C.Situacao = Aberto).Select(Function(C) New With {C.Ordem, C.Valor_Pago}).
+                    ToList().ToDictionary(Function(C) C.Ordem, Function(C) C.Valor_Pago)
+            End Using
+        End If
+        For Each Conta In Lista
             _Lista_Informacoes_Contas.Add(New Informacoes_Contas_Recebimento_Pagamento With {
                 .Ordem_Conta = Conta.Ordem, .Ordem_Cli_For = Conta.Ordem_Cli_For,
-                .Valor_Conta = Conta.Valor_Total, .Data_Vencimento = Conta.Data_Vencimento})
+                .Valor_Conta = Conta.Valor_Total - If(Pagos.ContainsKey(Conta.Ordem), Pagos(Conta.Ordem), 0D), .Data_Vencimento = Conta.Data_Vencimento})
         Next
         If Data_Vencimento Is Nothing AndAlso _Lista_Informacoes_Contas.Count > 0 Then Data_Vencimento = _Lista_Informacoes_Contas.Min(Function(C) C.Data_Vencimento)
     End Sub
