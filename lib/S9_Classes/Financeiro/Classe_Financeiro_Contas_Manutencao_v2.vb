@@ -64,7 +64,8 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
 
     ''' <summary>
     ''' The receipt of the accounts settled (paid by a supplier's receipt when the accounts are payables), with the
-    ''' balance still open of the customer when Incluir_Saldo_Futuro.
+    ''' balance still open of the customer when Incluir_Saldo_Futuro. An account the settlement (Formas_Recebimento_Pagamento)
+    ''' paid shows what it received (Valor_Total_Cobrado), not its value.
     ''' </summary>
     Public Function Gerar_Recibo(Contas As ObservableCollection(Of IFinanceiro_Contas), Incluir_Saldo_Futuro As Boolean,
                                  Optional Editavel As Boolean = False, Optional Obriga_Imprimir As Boolean = False) As Classe_Financeiro_Recibos
@@ -76,6 +77,10 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
             Recibo.Lista_Contas_Em_Aberto = Contexto_Lista.Set(Of Financeiro_Contas)().
                 Where(Function(C) C.Ordem_Cli_For = Cli_For AndAlso C.Pagar_Receber = Codigo_RecPag AndAlso C.Situacao = Aberto).ToList()
         End If
+        For Each Conta In Contas
+            Dim Recebido = Formas_Recebimento_Pagamento.Lista_Informacoes_Contas.Where(Function(I) I.Ordem_Conta = Conta.Ordem).Sum(Function(I) I.Valor_Recebido)
+            If Recebido > 0 Then Conta.Valor_Total_Cobrado = Recebido
+        Next
         Recibo.Gerar(Contas, Incluir_Saldo_Futuro)
         Return Recibo
     End Function
