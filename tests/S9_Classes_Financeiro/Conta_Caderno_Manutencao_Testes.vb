@@ -33,10 +33,10 @@ Public Class Conta_Caderno_Manutencao_Testes
         Assert.Equal(Efetivada, Recebido.Situacao)
         Assert.Equal(Data, Recebido.Data_Pagamento.Value)
 
-        Dim Descontado = Novo()
-        Classe_Financeiro_Conta_Caderno_Manutencao_v2.Baixar_Lancamentos({Descontado}, Tipo_Baixa_Conta_Caderno.Desconto, 15D, 0D, Recebidos, Data)
-        Assert.Equal(35D, Descontado.Valor_Base)
-        Assert.NotEqual(Efetivada, Descontado.Situacao)
+        Dim Descontados = {Novo(), New View_Financeiro_Contas_Busca_Conta_Caderno With {.Ordem = 6, .Valor_Base = 5D}}
+        Classe_Financeiro_Conta_Caderno_Manutencao_v2.Baixar_Lancamentos(Descontados, Tipo_Baixa_Conta_Caderno.Desconto, 9D, 0D, Recebidos, Data)
+        Assert.Equal({42D, 4D}, Descontados.Select(Function(L) L.Valor_Base))
+        Assert.NotEqual(Efetivada, Descontados(0).Situacao)
 
         Dim Acrescido = Novo()
         Classe_Financeiro_Conta_Caderno_Manutencao_v2.Baixar_Lancamentos({Acrescido}, Tipo_Baixa_Conta_Caderno.Acrescimo, 5D, 0D, Recebidos, Data)

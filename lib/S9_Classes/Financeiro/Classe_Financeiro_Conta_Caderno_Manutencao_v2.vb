@@ -221,15 +221,16 @@ Public Class Classe_Financeiro_Conta_Caderno_Manutencao_v2
 
     ''' <summary>
     ''' The entries the settlement pays: by a receipt or a tab exit what each leaves open; by a discount or an addition
-    ''' the value typed; by a withdrawal the value of the quantity typed, in the proportion of the entry's value to its
+    ''' its share of the value typed (Partes_Valor); by a withdrawal the value of the quantity typed, in the proportion of the entry's value to its
     ''' quantity.
     ''' </summary>
     Public Sub Preenche_Informacoes_Valor()
+        Dim Partes = Partes_Valor(Lista_Selecionados, Valor_Baixar)
         For Each Lancamento In Lista_Selecionados
             Dim Valor As Decimal
             Select Case Tipo_Baixa
                 Case Tipo_Baixa_Conta_Caderno.Desconto, Tipo_Baixa_Conta_Caderno.Acrescimo
-                    Valor = Valor_Baixar
+                    Valor = Partes(Lista_Selecionados.IndexOf(Lancamento))
                 Case Tipo_Baixa_Conta_Caderno.Sangria_Valor_Cliente_Nao_Recebeu
                     Valor = If(Lancamento.Qtde_Base = 0, 0D, Math.Round(Lancamento.Valor_Base * Quantidade_Movida / Lancamento.Qtde_Base, 2))
                 Case Else
@@ -243,7 +244,8 @@ Public Class Classe_Financeiro_Conta_Caderno_Manutencao_v2
     ''' <summary>
     ''' Writes the settlement confirmed on the payment screen (Formas_Recebimento_Pagamento), in one save: the entries
     ''' chosen by its kind (Baixar_Lancamentos), the payment with its cheques, card slips and instalments (and the
-    ''' accounts they make) and its bank-account amount as a bank entry (of the payment, Ordem_Formas_Recebimento_Pagamento_Origem).
+    ''' accounts they make) and what it takes and gives besides its forms, as the maintenance writes it
+    ''' (Gravar_Lancamentos: credit used, change kept as credit, the bank-account amount as a bank entry).
     ''' True when some entry was settled.
     ''' </summary>
     Public Function Gravar_Baixa() As Task(Of Boolean)
@@ -256,7 +258,7 @@ Public Class Classe_Financeiro_Conta_Caderno_Manutencao_v2
         Dim Data = If(Formas.Data_Recebimento_Pagamento, Date.Today)
         Return Task.Run(
             Function()
-                Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+                Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID), Transacao = Contexto.Database.BeginTransaction()
                     Dim Lancamentos = Contexto.Set(Of View_Financeiro_Contas_Busca_Conta_Caderno)().Where(Function(L) Ordens.Contains(L.Ordem)).ToList()
                     If Lancamentos.Count = 0 Then Return False
                     Baixar_Lancamentos(Lancamentos, Tipo, Valor, Quantidade, Recebidos, Data)
@@ -264,12 +266,11 @@ Public Class Classe_Financeiro_Conta_Caderno_Manutencao_v2
                     Dim Registro = Formas.Linha
                     If Registro.Ordem_Cli_For = 0 Then Registro.Ordem_Cli_For = Primeiro.Ordem_Cli_For
                     Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Add(Registro)
-                    Dim Bancario = Classe_Financeiro_Contas_Manutencao_v2.Lancamento_Bancario(Formas, Primeiro.Ordem_Cli_For, Primeiro.Ordem_Filial, Data, Primeiro.Descricao, Tela_Origem)
-                    If Bancario IsNot Nothing Then Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)().Add(Bancario)
                     Contexto.SaveChanges()
-                    If Bancario IsNot Nothing Then Bancario.Ordem_Formas_Recebimento_Pagamento_Origem = Registro.Ordem
+                    Formas.Gravar_Lancamentos(Contexto, Registro.Ordem_Cli_For, Primeiro.Ordem_Filial, Data, Primeiro.Descricao)
                     Formas.Adicionar_Formas_Contas(Contexto, Primeiro.Descricao, Primeiro.Ordem_Filial, Plano, Primeiro.Ordem_Vendedor1, Primeiro.Ordem_Vendedor2, Data, Tela_Origem)
                     Contexto.SaveChanges()
+                    Transacao.Commit()
                 End Using
                 Return True
             End Function)
@@ -278,17 +279,18 @@ Public Class Classe_Financeiro_Conta_Caderno_Manutencao_v2
     ''' <summary>
     ''' The entries settled by the kind Tipo: a receipt or a tab exit pays each by what the payment gave it (Recebidos,
     ''' by the entry's Ordem), the quantity paid following in proportion; a discount lowers and an addition raises each
-    ''' entry's value by Valor; a withdrawal of what the customer did not receive takes Quantidade out of each entry,
+    ''' entry's value by its share of Valor (Partes_Valor); a withdrawal of what the customer did not receive takes Quantidade out of each entry,
     ''' with its value at the entry's unit value. An entry left with nothing open is closed on Data.
     ''' </summary>
     Public Shared Sub Baixar_Lancamentos(Lancamentos As IList(Of View_Financeiro_Contas_Busca_Conta_Caderno), Tipo As Tipo_Baixa_Conta_Caderno, Valor As Decimal,
                                          Quantidade As Decimal, Recebidos As IDictionary(Of Integer, Decimal), Data As Date)
+        Dim Partes = Partes_Valor(Lancamentos, Valor)
         For Each Lancamento In Lancamentos
             Select Case Tipo
                 Case Tipo_Baixa_Conta_Caderno.Desconto
-                    Lancamento.Valor_Base -= Valor
+                    Lancamento.Valor_Base -= Partes(Lancamentos.IndexOf(Lancamento))
                 Case Tipo_Baixa_Conta_Caderno.Acrescimo
-                    Lancamento.Valor_Base += Valor
+                    Lancamento.Valor_Base += Partes(Lancamentos.IndexOf(Lancamento))
                 Case Tipo_Baixa_Conta_Caderno.Sangria_Valor_Cliente_Nao_Recebeu
                     If Lancamento.Qtde_Base <> 0 Then Lancamento.Valor_Base -= Math.Round(Lancamento.Valor_Base * Quantidade / Lancamento.Qtde_Base, 2)
                     Lancamento.Qtde_Base -= Quantidade
@@ -304,14 +306,19 @@ Public Class Classe_Financeiro_Conta_Caderno_Manutencao_v2
         Next
     End Sub
 
+    ''' <summary>A discount or an addition of Valor shared among the entries by what each leaves open, in cents.</summary>
+    Public Shared Function Partes_Valor(Lancamentos As IList(Of View_Financeiro_Contas_Busca_Conta_Caderno), Valor As Decimal) As List(Of Decimal)
+        Return Classe_Financeiro_Contas_Manutencao_Devolucoes_Depositados_v2.Ratear(Valor, Lancamentos.Select(Function(L) L.Valor_Total - L.Valor_Pago).ToList())
+    End Function
+
     ''' <summary>
     ''' The entries settled as the accounts a receipt lists: each with its customer, description and date, of the value
-    ''' the settlement gave it.
+    ''' the settlement received for it.
     ''' </summary>
     Public Function Contas_Recibo() As ObservableCollection(Of IFinanceiro_Contas)
         Dim Contas = Lista_Selecionados.Select(Function(L) CType(New Financeiro_Contas With {
             .Ordem = L.Ordem, .Ordem_Cli_For = L.Ordem_Cli_For, .Descricao = L.Descricao, .Data_Vencimento = L.Data_Emissao,
-            .Valor_Total = Formas_Recebimento_Pagamento.Lista_Informacoes_Contas.Where(Function(I) I.Ordem_Conta = L.Ordem).Sum(Function(I) I.Valor_Conta)}, IFinanceiro_Contas))
+            .Valor_Total = Formas_Recebimento_Pagamento.Lista_Informacoes_Contas.Where(Function(I) I.Ordem_Conta = L.Ordem).Sum(Function(I) I.Valor_Recebido)}, IFinanceiro_Contas))
         Return New ObservableCollection(Of IFinanceiro_Contas)(Contas)
     End Function
 
