@@ -89,7 +89,9 @@ Public Class Classe_Financeiro_Vale_Funcionario
     ''' <summary>
     ''' Writes the voucher being given (Validar_Linha first) with its payment to the employee confirmed on the payment
     ''' screen: the payment (Formas.Gravar_Linha, with its cheques, card slips and instalments, each becoming an open
-    ''' payable), the payable of the voucher paid by it (Conta_Do_Vale), to which the voucher is linked, and the voucher.
+    ''' payable), the payable of the voucher paid by it (Conta_Do_Vale), to which the voucher is linked, what the payment
+    ''' takes and gives besides its forms (Formas.Gravar_Lancamentos: the bank entry of what is paid from a bank account,
+    ''' credit used) and the voucher.
     ''' </summary>
     Public Sub Gravar_Vale(Formas As Classe_Formas_Recebimento_Pagamento_v2)
         Validar_Linha()
@@ -109,6 +111,7 @@ Public Class Classe_Financeiro_Vale_Funcionario
                                                                              Filial, Plano, 0, 0, Data, Tela_De_Origem.Lancamento_Baixa_Vales_Funcionario))
             Next
             Contexto.SaveChanges()
+            Formas.Gravar_Lancamentos(Contexto, Cli_For, Filial, Data, Linha.Descricao)
             Linha.Ordem_Financeiro_Contas = Conta.Ordem
         End Using
         Gravar_Linha()
