@@ -4,6 +4,10 @@ Public Class Beneficiario_Info
     Public Property Carteira As String = ""
     Public Property Agencia As String = ""
     Public Property Conta As String = ""
+    ''' <summary>The check digits of the agency, of the account and of both (one character each, as the bank gives them).</summary>
+    Public Property Digito_Agencia As String = ""
+    Public Property Digito_Conta As String = ""
+    Public Property Digito_Agencia_Conta As String = ""
     ''' <summary>The beneficiary's code at the bank (goes into the barcode).</summary>
     Public Property Codigo As String = ""
     Public Property Nome As String = ""

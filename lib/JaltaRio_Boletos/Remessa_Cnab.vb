@@ -29,9 +29,9 @@ Public Class Remessa_Cnab
         Dim Primeiro = Boletos(0), Empresa = Primeiro.Beneficiario_Info
         Dim Banco = N(CInt(Primeiro.Banco), 3)
         Dim Inscricao = Tipo_Inscricao(Empresa.Documento) & N(Empresa.Documento, 15)
-        Dim Conta_Empresa = N(Empresa.Agencia, 5) & " " & N(Empresa.Conta, 12) & "  "
+        Dim Conta_Empresa = N(Empresa.Agencia, 5) & A(Empresa.Digito_Agencia, 1) & N(Empresa.Conta, 12) & A(Empresa.Digito_Conta, 1) & A(Empresa.Digito_Agencia_Conta, 1)
         Dim Linhas As New List(Of String) From {
-            Banco & "0000" & "0" & A("", 8) & Inscricao & A(Empresa.Codigo, 20) & Conta_Empresa & A(Empresa.Nome, 30) & A(Primeiro.Banco.ToString(), 30) &
+            Banco & "0000" & "0" & A("", 9) & Tipo_Inscricao(Empresa.Documento) & N(Empresa.Documento, 14) & A(Empresa.Codigo, 20) & Conta_Empresa & A(Empresa.Nome, 30) & A(Primeiro.Banco.ToString(), 30) &
             A("", 10) & "1" & Data.ToString("ddMMyyyy") & Data.ToString("HHmmss") & N(Numero_Remessa, 6) & "089" & "00000" & A("", 69),
             Banco & "0001" & "1" & "R" & "01" & "  " & "044" & " " & Inscricao & A(Empresa.Codigo, 20) & Conta_Empresa & A(Empresa.Nome, 30) &
             A("", 40) & A("", 40) & N(Numero_Remessa, 8) & Data.ToString("ddMMyyyy") & N(0, 8) & A("", 33)}

@@ -7,6 +7,7 @@ Public Class Remessa_Cnab_Testes
         Dim Slip As New Boleto With {.Banco = Bancos.Santander}
         With Slip.Beneficiario_Info
             .Nome = "Padaria São João" : .Documento = "12.345.678/0001-90" : .Agencia = "3456" : .Conta = "13000123" : .Codigo = "275733" : .Carteira = "102"
+            .Digito_Agencia = "7" : .Digito_Conta = "4"
         End With
         With Slip.Boleto_Info
             .Nosso_Numero = Nosso_Numero : .Valor_Documento = Valor : .Numero_Documento = Nosso_Numero
@@ -27,6 +28,10 @@ Public Class Remessa_Cnab_Testes
         Assert.All(L240, Sub(L) Assert.Equal(240, L.Length))
         Assert.Equal(2 + 2 * 2 + 2, L240.Count)
         Assert.Equal({"0", "1", "3", "3", "3", "3", "5", "9"}, L240.Select(Function(L) L.Substring(7, 1)))
+        Assert.Equal({New String(" "c, 9), "2", "12345678000190", "03456", "7", "000013000123", "4", " "},
+                     {L240(0).Substring(8, 9), L240(0).Substring(17, 1), L240(0).Substring(18, 14), L240(0).Substring(52, 5), L240(0).Substring(57, 1),
+                      L240(0).Substring(58, 12), L240(0).Substring(70, 1), L240(0).Substring(71, 1)})
+        Assert.Equal({"2", "012345678000190", "0345670000130001234 "}, {L240(1).Substring(17, 1), L240(1).Substring(18, 15), L240(1).Substring(53, 20)})
         Assert.Equal("P", L240(2).Substring(13, 1))
         Assert.Equal("0000000007250", L240(2).Substring(37, 20).Trim())
         Assert.Equal("000000000004550", L240(2).Substring(85, 15))

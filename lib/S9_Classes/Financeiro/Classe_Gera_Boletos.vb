@@ -217,6 +217,9 @@ Public Class Classe_Gera_Boletos
             .Banco_Tipo = CInt(Banco)
             .Agencia = If(Conta_Bancaria.Agencia, "")
             .Conta = If(Conta_Bancaria.Numero_Conta, "")
+            .Digito_Agencia = If(Conta_Bancaria.Digito_Agencia, "")
+            .Digito_Conta = If(Conta_Bancaria.Digito_Conta, "")
+            .Digito_Agencia_Conta = If(Conta_Bancaria.Digito_Agencia_Conta, "")
             .Carteira = If(Conta_Bancaria.Carteira, "")
             .Codigo = If(Conta_Bancaria.Codigo_Beneficiario, "")
             If Filial IsNot Nothing Then
