@@ -80,6 +80,7 @@ Partial Public Class S9DbContext
                 For Each Gatilho In Gatilhos
                     Database.ExecuteSqlCommand(Gatilho)
                 Next
+                Criar_Plano_Contas_Fixos()
             End If
             _Bases_Verificadas.Add(Conexao)
         End SyncLock
