@@ -9,7 +9,7 @@ Public Class Conta_Caderno_Fechamento_Testes
     Public Sub Fechamento_Faz_Uma_Conta_A_Receber_Por_Cliente_E_Fecha_Os_Lancamentos()
         Dim Aberto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
         Dim Fechamento As New Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2 With {
-            .Data_Compras_Ate = New Date(2026, 6, 30), .Descricao = "Conta de junho", .Tipo_Parcelamento = Tipos_Conta.Boleto, .Data_Type_Fechamento = 2, .Dia_Fechamento_Conta = 10}
+            .Data_Compras_Ate = New Date(2026, 6, 30), .Descricao = "Conta de junho", .Tipo_Parcelamento = Tipos_Conta.Boleto, .Data_Type_Fechamento = 2, .Dia_Fechamento_Conta = 10, .Gerar_Receber = True}
         Fechamento.Detalhe_Plano_Contas3.Desabilita_Buscas = True
         Fechamento.Detalhe_Plano_Contas3.Valor_Salvar = 9
         Dim Pao As New View_Financeiro_Contas_Busca_Conta_Caderno With {.Ordem_Cli_For = 7, .Ordem_Filial = 1, .Tipo_Operacao = "S", .Ordem_Prod_Serv = 3, .Qtde_Base = 10D, .Valor_Base = 5D, .Situacao = Aberto}
@@ -30,6 +30,23 @@ Public Class Conta_Caderno_Fechamento_Testes
                                                 Assert.Equal(L.Valor_Base, L.Valor_Pago)
                                             End Sub)
         Assert.Equal(Aberto, Credor.Situacao)
+        Assert.Empty(Fechamento.Lancamentos_Bancarios)
+    End Sub
+
+    <Fact>
+    Public Sub Fechamento_Faz_O_Que_Cada_Opcao_Diz_No_Dia_Do_Cliente()
+        Dim Aberto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
+        Dim Fechamento As New Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2 With {.Data_Compras_Ate = New Date(2026, 6, 30), .Data_Type_Fechamento = 1, .Gerar_Saida = True}
+        Fechamento.Detalhe_Conta_Bancaria.Desabilita_Buscas = True
+        Fechamento.Detalhe_Conta_Bancaria.Valor_Salvar = 4
+        Dim Lancamentos = {New View_Financeiro_Contas_Busca_Conta_Caderno With {.Ordem_Cli_For = 7, .Ordem_Filial = 1, .Tipo_Operacao = "S", .Valor_Base = 25D, .Situacao = Aberto},
+                           New View_Financeiro_Contas_Busca_Conta_Caderno With {.Ordem_Cli_For = 8, .Ordem_Filial = 1, .Tipo_Operacao = "S", .Valor_Base = 15D, .Situacao = Aberto}}
+
+        Assert.Empty(Fechamento.Fechar(Lancamentos, New Dictionary(Of Integer, Decimal), New Date(2026, 7, 1), New Dictionary(Of Integer, Integer) From {{7, 20}}))
+        Assert.Equal({New Date(2026, 7, 20), New Date(2026, 6, 30)}, Fechamento.Fechamentos.Select(Function(C) C.Data_Vencimento.Value))
+        Assert.Equal({25D, 15D}, Fechamento.Lancamentos_Bancarios.Select(Function(L) L.Valor))
+        Assert.All(Fechamento.Lancamentos_Bancarios, Sub(L) Assert.Equal({4, 1}, {L.Ordem_Conta_Bancaria, L.Ordem_Filial}))
+        Assert.All(Lancamentos, Sub(L) Assert.Equal(L.Valor_Base, L.Valor_Pago))
     End Sub
 
 End Class

@@ -537,6 +537,17 @@ Public Class Cli_For
         End Set
     End Property
 
+    Private _Conta_Fecha_Dia As Integer
+    ''' <summary>The day of the month the customer's tab account closes (0: none).</summary>
+    Public Property Conta_Fecha_Dia As Integer
+        Get
+            Return _Conta_Fecha_Dia
+        End Get
+        Set(value As Integer)
+            SetProperty(_Conta_Fecha_Dia, value)
+        End Set
+    End Property
+
     Private _Texto_Venda As String
     Public Property Texto_Venda As String
         Get

@@ -156,25 +156,33 @@ Public Class Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2
 
     ''' <summary>
     ''' Closes the tab accounts of the filters: the open entries bought in the period (Data_Compras_De to Data_Compras_Ate)
-    ''' are valued at the price table chosen and each customer's become his receivable (Fechar), in one save; the customers
-    ''' closed go to Lista_Fechamentos.
+    ''' are valued at the price table chosen and closed by each customer (Fechar, with the customers' own closing days),
+    ''' in one save: the receivables and bank entries of the options ticked, and with Gerar_Saida each customer's exit
+    ''' movement (Gravar_Saida); the customers closed go to Lista_Fechamentos.
     ''' </summary>
     Public Sub Fechar_Contas()
         Dim Aberto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
         Dim De = Data_Compras_De.Value.Date, Ate = Data_Compras_Ate.Value.Date.AddDays(1)
         Dim Tabela = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Filtro.Detalhe_Tabela_Preco)
-        Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+        Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID), Transacao = Contexto.Database.BeginTransaction()
             Dim Lancamentos = Filtro.Filtrar(Contexto.Set(Of View_Financeiro_Contas_Busca_Conta_Caderno)()).
                 Where(Function(L) L.Situacao = Aberto AndAlso L.Data_Emissao >= De AndAlso L.Data_Emissao < Ate).ToList()
             Dim Produtos = Lancamentos.Select(Function(L) L.Ordem_Prod_Serv).Where(Function(P) P <> 0).Distinct().ToList()
             Dim Precos = Contexto.Set(Of Prod_Serv_Precos)().AsNoTracking().Where(Function(P) P.Ordem_Tabela_Preco = Tabela AndAlso Produtos.Contains(P.Ordem_Prod_Serv)).
                 ToList().GroupBy(Function(P) P.Ordem_Prod_Serv).ToDictionary(Function(G) G.Key, Function(G) G.First().Preco)
-            Dim Contas = Fechar(Lancamentos, Precos, Date.Today)
-            Contexto.Set(Of Financeiro_Contas)().AddRange(Contas)
-            Contexto.SaveChanges()
-            Dim Ordens_Clientes = Contas.Select(Function(C) C.Ordem_Cli_For).ToList()
+            Dim Ordens_Clientes = Lancamentos.Select(Function(L) L.Ordem_Cli_For).Distinct().ToList()
             Dim Clientes = Contexto.Set(Of Cli_For)().AsNoTracking().Where(Function(C) Ordens_Clientes.Contains(C.Ordem)).ToDictionary(Function(C) C.Ordem)
-            Lista_Fechamentos = Contas.Select(Function(C) New Linha_Fechamento_Conta_Caderno With {
+            Dim Contas = Fechar(Lancamentos, Precos, Date.Today, Clientes.ToDictionary(Function(C) C.Key, Function(C) C.Value.Conta_Fecha_Dia))
+            Contexto.Set(Of Financeiro_Contas)().AddRange(Contas)
+            Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)().AddRange(Lancamentos_Bancarios)
+            Contexto.SaveChanges()
+            If Gerar_Saida Then
+                For Each Fechamento In Fechamentos
+                    Gravar_Saida(Contexto, Fechamento, Lancamentos.Where(Function(L) L.Ordem_Cli_For = Fechamento.Ordem_Cli_For).ToList())
+                Next
+            End If
+            Transacao.Commit()
+            Lista_Fechamentos = Fechamentos.Select(Function(C) New Linha_Fechamento_Conta_Caderno With {
                 .Cliente_Codigo = If(Clientes.ContainsKey(C.Ordem_Cli_For), Clientes(C.Ordem_Cli_For).Codigo, ""),
                 .Cliente_Nome = If(Clientes.ContainsKey(C.Ordem_Cli_For), Clientes(C.Ordem_Cli_For).Nome, ""),
                 .Conta_Cliente_Codigo = C.Ordem.ToString(), .Conta_Cliente_Ordem = C.Ordem, .Total_Valor_Conta = C.Valor_Total,
@@ -182,38 +190,51 @@ Public Class Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2
         End Using
     End Sub
 
+    ''' <summary>Each customer's close of the last Fechar: the account of his balance (written as his receivable when Gerar_Receber).</summary>
+    Public ReadOnly Property Fechamentos As New List(Of Financeiro_Contas)
+    ''' <summary>The bank entries of the last Fechar (Gerar_Saida): each close paid into the bank account chosen.</summary>
+    Public ReadOnly Property Lancamentos_Bancarios As New List(Of Financeiro_Contas_Bancarias_Lancamentos)
+
     ''' <summary>
-    ''' The receivables of the open entries given, one a customer: the entries of a product with a price in Precos are
-    ''' valued at it first (Classe_Financeiro_Conta_Caderno_Atualizar_Valores_v2.Atualizar_Valor); the account is of
+    ''' Closes the open entries given, one close a customer (Fechamentos): the entries of a product with a price in Precos
+    ''' are valued at it first (Classe_Financeiro_Conta_Caderno_Atualizar_Valores_v2.Atualizar_Valor); the close is of
     ''' what they leave open (Classe_Financeiro_Conta_Caderno_v2.Saldo), of the kind, chart of accounts and description
-    ''' chosen, due on Vencimento (else, with the screen's closing day, on that day of the month after the period; else
-    ''' at the period's end). The entries are paid in full on Data and closed; a customer whose balance is not above
-    ''' zero gets no account.
+    ''' chosen, due on Vencimento (else on the closing day, the screen's or, Data_Type_Fechamento 1, the customer's own in
+    ''' Dias_Clientes, of the month after the period; else at the period's end). The entries are paid in full on Data and
+    ''' closed; a customer whose balance is not above zero is not closed. Returns the closes as receivables when
+    ''' Gerar_Receber (none otherwise); with Gerar_Saida each close is paid into the bank account chosen (Lancamentos_Bancarios).
     ''' </summary>
-    Public Function Fechar(Lancamentos As IList(Of View_Financeiro_Contas_Busca_Conta_Caderno), Precos As IDictionary(Of Integer, Decimal), Data As Date) As List(Of Financeiro_Contas)
-        Dim Contas As New List(Of Financeiro_Contas)
+    Public Function Fechar(Lancamentos As IList(Of View_Financeiro_Contas_Busca_Conta_Caderno), Precos As IDictionary(Of Integer, Decimal), Data As Date,
+                           Optional Dias_Clientes As IDictionary(Of Integer, Integer) = Nothing) As List(Of Financeiro_Contas)
+        Fechamentos.Clear()
+        Lancamentos_Bancarios.Clear()
         Dim Efetivada = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Efetivada)
         Dim Plano = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Plano_Contas3)
         Dim Tipo = Classe_Financeiro_Contas_Filtros_v2.Codigo(If(Tipo_Parcelamento, Tipos_Conta.Carteira))
         Dim Fim = If(Data_Compras_Ate, Data).Date
-        Dim Vence As Date = If(Vencimento, Fim)
-        If Not Vencimento.HasValue AndAlso Data_Type_Fechamento = 2 AndAlso Dia_Fechamento_Conta.HasValue Then
-            Dim Mes = Fim.AddMonths(1)
-            Vence = New Date(Mes.Year, Mes.Month, Math.Max(1, Math.Min(Dia_Fechamento_Conta.Value, Date.DaysInMonth(Mes.Year, Mes.Month))))
-        End If
         For Each Cliente In Lancamentos.GroupBy(Function(L) L.Ordem_Cli_For)
             For Each Lancamento In Cliente.Where(Function(L) Precos.ContainsKey(L.Ordem_Prod_Serv))
                 Classe_Financeiro_Conta_Caderno_Atualizar_Valores_v2.Atualizar_Valor(Lancamento, Precos(Lancamento.Ordem_Prod_Serv))
             Next
             Dim Valor = Classe_Financeiro_Conta_Caderno_v2.Saldo(Cliente)
             If Valor <= 0 Then Continue For
-            Contas.Add(New Financeiro_Contas With {
+            Dim Dia = If(Data_Type_Fechamento = 1, If(Dias_Clientes IsNot Nothing AndAlso Dias_Clientes.ContainsKey(Cliente.Key) AndAlso Dias_Clientes(Cliente.Key) > 0,
+                                                       Dias_Clientes(Cliente.Key), CType(Nothing, Integer?)), Dia_Fechamento_Conta)
+            Dim Mes = Fim.AddMonths(1)
+            Dim Vence As Date = If(Vencimento, If(Dia.HasValue, New Date(Mes.Year, Mes.Month, Math.Max(1, Math.Min(Dia.Value, Date.DaysInMonth(Mes.Year, Mes.Month)))), Fim))
+            Fechamentos.Add(New Financeiro_Contas With {
                 .Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber),
                 .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto),
                 .Tipo = Tipo, .Tipo_Conta = Tipo, .Tela_Origem = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_De_Origem.Conta_Caderno),
                 .Ordem_Cli_For = Cliente.Key, .Ordem_Filial = Cliente.First().Ordem_Filial, .Ordem_Plano_Contas3 = Plano,
                 .Ordem_Vendedor1 = Cliente.First().Ordem_Vendedor1, .Descricao = Descricao,
                 .Data_Emissao = Data, .Data_Vencimento = Vence, .Valor_Base = Valor, .Valor_Total = Valor})
+            If Gerar_Saida Then
+                Lancamentos_Bancarios.Add(New Financeiro_Contas_Bancarias_Lancamentos With {
+                    .Ordem_Conta_Bancaria = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Conta_Bancaria), .Ordem_Filial = Cliente.First().Ordem_Filial,
+                    .Ordem_Cli_For = Cliente.Key, .Data_Emissao = Data, .Data_Gravacao = Date.Now, .Descricao = Descricao, .Valor = Valor,
+                    .Credito_Debito = Classe_Financeiro_Contas_Filtros_v2.Codigo(Credito_Debito.Credito), .Tela_Origem = Tela_De_Origem.Conta_Caderno.ToString()})
+            End If
             For Each Lancamento In Cliente
                 Lancamento.Valor_Pago = Lancamento.Valor_Base
                 Lancamento.Qtde_Paga = Lancamento.Qtde_Base
@@ -221,8 +242,38 @@ Public Class Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2
                 Lancamento.Situacao = Efetivada
             Next
         Next
-        Return Contas
+        Return If(Gerar_Receber, Fechamentos.ToList(), New List(Of Financeiro_Contas))
     End Function
+
+    ''' <summary>
+    ''' The exit movement of a customer's close (Fechamento) under the operation chosen (Detalhe_Operacoes, its kind), of
+    ''' the close's value and with the entries' products and quantities (returns taken off) at their closed values as its
+    ''' items; not effected in stock (the goods left with the entries), with its search row as every movement's, and the
+    ''' close's receivable (when written) as its financial part.
+    ''' </summary>
+    Private Sub Gravar_Saida(Contexto As S9DbContext, Fechamento As Financeiro_Contas, Lancamentos As IList(Of View_Financeiro_Contas_Busca_Conta_Caderno))
+        Dim Ordem_Operacao = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Operacoes)
+        Dim Tipo = Contexto.Set(Of Operacoes)().AsNoTracking().Where(Function(O) O.Ordem = Ordem_Operacao).Select(Function(O) O.Tipo).FirstOrDefault()
+        Dim Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Tipos_Operacao.Saida))
+        Dim Movimento As New Movimento With {.Ordem_Filial = Fechamento.Ordem_Filial, .Ordem_Cli_For = Fechamento.Ordem_Cli_For, .Ordem_Vendedor1 = Fechamento.Ordem_Vendedor1,
+                                             .Data = Fechamento.Data_Emissao, .Efetivado_Estoque = False, .Efetivado_Financeiro = Gerar_Receber, .Entrada_Saida = Saida, .Tipo_Operacao = Tipo,
+                                             .Ordem_Financeiro = If(Gerar_Receber, Fechamento.Ordem, 0), .Observacao = Descricao,
+                                             .Preco_Total_Prod = Fechamento.Valor_Total, .Preco_Final_Somado = Fechamento.Valor_Total}
+        Contexto.Set(Of Movimento)().Add(Movimento)
+        Contexto.SaveChanges()
+        Contexto.Set(Of View_Movimento_Pesquisa)().Add(New View_Movimento_Pesquisa With {
+            .Ordem = Movimento.Ordem, .Ordem_Movimento = Movimento.Ordem, .Data = Movimento.Data, .Ordem_Cli_For = Movimento.Ordem_Cli_For, .Ordem_Filial = Movimento.Ordem_Filial,
+            .Ordem_Operacao = Ordem_Operacao, .Tipo = Tipo, .Tipo_Operacao = Tipo, .Entrada_Saida = Saida, .Ordem_Vendedor1 = Movimento.Ordem_Vendedor1, .Financeiro_Efetivado = Gerar_Receber})
+        For Each Produto In Lancamentos.Where(Function(L) L.Ordem_Prod_Serv <> 0).GroupBy(Function(L) L.Ordem_Prod_Serv)
+            Dim Quantidade = Produto.Sum(Function(L) If(L.Tipo_Operacao = "E", -1D, 1D) * L.Qtde_Base)
+            Dim Total = Produto.Sum(Function(L) If(L.Tipo_Operacao = "E", -1D, 1D) * L.Valor_Base)
+            If Quantidade <= 0 Then Continue For
+            Contexto.Set(Of View_Movimento_Prod_Serv)().Add(New View_Movimento_Prod_Serv With {
+                .Ordem_Movimento = Movimento.Ordem, .Ordem_Prod_Serv = Produto.Key, .Codigo = Produto.First().Prod_Serv_Codigo, .Nome = Produto.First().Descricao,
+                .Quantidade = Quantidade, .Preco_Unitario = Math.Round(Total / Quantidade, 2), .Preco_Total = Total, .Preco_Total_Com_Desconto = Total})
+        Next
+        Contexto.SaveChanges()
+    End Sub
 
     ''' <summary>Puts the chart of accounts, operation and bank account of the settings into the close.</summary>
     Public Sub Carregar_Configuracoes()
