@@ -317,8 +317,8 @@ Public Class Tela_Remarcacao_Preco
     Public Async Sub Editar(Valor_Localizar As Object, Optional Volta_Primeira_Aba As Boolean = True, Optional Procura_Codigo As Object = 0, Optional Usar_Ordem As Boolean = False) Implements ITela_Edicao_Local.Editar
         Dim Valor_Local_Localizar As Object = Valor_Localizar
         Dim Familia As Object = Procura_Codigo
-        ' Opened from the menu, with no search screen, the screen's own controller reads the row.
-        Dim Controlador_Busca As S9_Classes.Classe_Remarcacao_Preco = If(_Tela_Busca Is Nothing, _Controlador, _Tela_Busca.Controlador)
+        ' The row is read into the controller the screen shows (the search's own one in Corporate mode).
+        Dim Controlador_Busca As S9_Classes.Classe_Remarcacao_Preco = _Controlador
         Await Task.Factory.StartNew(
                 Sub()
                     If Not Controlador_Busca.Acha1(Valor_Local_Localizar) Then '' Nao achou a linha apresenta mensagem e cria nova
@@ -334,6 +334,10 @@ Public Class Tela_Remarcacao_Preco
                             End Sub)
                     End If
                 End Sub)
+        ' Opened from the search, the screen is shown once its row is read; that row is the unchanged state.
+        If Parent Is Nothing AndAlso _Tela_Busca IsNot Nothing Then _Tela_Busca.Exibe_Tela_Edicao()
+        DChecker.Start()
+        Habilita_Botoes_Grid()
     End Sub
     Public Overloads Function Novo(Optional Verificar_DChecker As Boolean = False, Optional Novo_Codigo As Object = 0, Optional Ignorar_Foco As Boolean = False) As Boolean Implements ITela_Edicao_Local.Novo
         ' The function returns False by default, doing nothing in Corporate Plus mode until
