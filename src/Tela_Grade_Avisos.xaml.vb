@@ -65,6 +65,8 @@ Public Class CountSearchScreen
         ' Configurar_UserControls, which reads Controlador and its employee settings.
         _Controlador = Classe_Quadro_Avisos.Instancia
         Configurar_UserControls()
+        ' The tab the employee chose to see first ("Exibir na tela inicial" of his notices).
+        Slider.SelectedIndex = Controlador.Configuracoes_Funcionarios.ABA_TELA_INICIAL
 
         ' Set after the tabs are configured, so the slider and each tab's Slider_Menu all bind to
         ' the same Classe_Quadro_Avisos.Instancia.

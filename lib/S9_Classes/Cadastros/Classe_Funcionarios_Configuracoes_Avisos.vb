@@ -37,7 +37,8 @@ Public Class Classe_Funcionarios_Configuracoes_Avisos
         {"CONTAGENS_ESTOQUE_ANDAMENTO", True},
         {"PEDIDOS_COMPRA_NAO_RECEBIDOS", True},
         {"PRODUTOS_ESTOQUE_ZERO_NEGATIVO", True},
-        {"ALTURA_AVISO_A_FAZER", 3}
+        {"ALTURA_AVISO_A_FAZER", 3},
+        {"ABA_TELA_INICIAL", 0}
     }
 
     Public Sub New(Ordem_Funcionario As Integer)
@@ -74,6 +75,16 @@ Public Class Classe_Funcionarios_Configuracoes_Avisos
         End Get
         Set(value As Integer)
             Valor_Campo("ALTURA_AVISO_A_FAZER") = value
+        End Set
+    End Property
+
+    ''' <summary>The tab the notices board shows first ("Exibir na tela inicial"), in the board's order: 0 system, 1 registers, 2 movement, 3 finance, 4 office.</summary>
+    Public Property ABA_TELA_INICIAL As Integer
+        Get
+            Return Valor_Campo_Tipado("ABA_TELA_INICIAL", 0)
+        End Get
+        Set(value As Integer)
+            Valor_Campo("ABA_TELA_INICIAL") = value
         End Set
     End Property
 
