@@ -115,7 +115,7 @@ Partial Public Class UC_Funcionarios_Cadastrais
 #Region "Métodos de Interface"
 
     Private Sub Senha_PasswordChanged(sender As Object, e As RoutedEventArgs) Handles Senha.PasswordChanged
-        Tela_Pai._Senha = Senha.Password
+        Tela_Pai.Controlador.Informar_Senha(Senha.Password)
     End Sub
 
     ''' <summary>

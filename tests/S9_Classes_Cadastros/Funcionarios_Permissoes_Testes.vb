@@ -28,4 +28,35 @@ Public Class Funcionarios_Permissoes_Testes
         Assert.Equal(0, Iguais.Count())
     End Sub
 
+    ''' <summary>The security tab looks an option already given up by its description, then by its code (late bound, as the tab's list is typed IList).</summary>
+    <Fact>
+    Public Sub Opcao_Ja_Dada_Ao_Funcionario_E_Achada_Como_A_Aba_De_Seguranca_Procura()
+        Dim Dada As New S9_Classe_Dados.Segurancas
+        Dada.Seta_Funcionario(7)
+        Dada.Initialize_Opcao(New S9_Funcoes.Seguranca.Item_Seguranca With {.Codigo = 90, .Grupo = "Opções", .Descricao = "Alterar preço na venda", .Opcao = True})
+        Dim Lista As IList = New List(Of S9_Classe_Dados.Segurancas) From {Dada, New S9_Classe_Dados.Segurancas With {.Funcionario = 7, .Codigo = 91}}
+
+        Dim Pela_Descricao = From O In Lista
+                             Where O.Opcao_Sistema IsNot Nothing AndAlso O.Opcao_Sistema.Descricao = "Alterar preço na venda" AndAlso O.Grupo_Sistema Is Nothing AndAlso O.Funcionario = 7
+        Dim Pelo_Codigo = From O In Lista
+                          Where O.Opcao_Sistema IsNot Nothing AndAlso O.Opcao_Sistema.Codigo = 90 AndAlso O.Grupo_Sistema Is Nothing AndAlso O.Funcionario = 7
+
+        Assert.Equal(1, Pela_Descricao.Count())
+        Assert.Equal(1, Pelo_Codigo.Count())   ' the screen group's row (code 91) is no option
+    End Sub
+
+    ''' <summary>What is typed in the register's password box is stored protected, so the login check accepts it; the stored one shown again stays.</summary>
+    <Fact>
+    Public Sub Senha_Digitada_No_Cadastro_E_Guardada_Protegida_E_Confere_No_Login()
+        Dim Controlador As New Classe_Funcionarios With {.Linha = New S9_Classe_Dados.Funcionarios With {.Ordem = 3, .Nome = "Ana"}}
+
+        Controlador.Informar_Senha("ana123")
+        Dim Guardada = Controlador.Linha.Senha
+        Assert.NotEqual("ana123", Guardada)
+        Assert.True(S9_Funcoes.Seguranca.Classe_Segurancas.Senha_Confere(Guardada, "ana123"))
+
+        Controlador.Informar_Senha(Guardada)
+        Assert.Equal(Guardada, Controlador.Linha.Senha)
+    End Sub
+
 End Class

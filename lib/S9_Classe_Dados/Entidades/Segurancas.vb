@@ -1,3 +1,4 @@
+Imports System.ComponentModel.DataAnnotations.Schema
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
@@ -126,6 +127,17 @@ Public Class Segurancas
         End Get
     End Property
 
+    ''' <summary>The single option of an option entry (its Codigo and Descricao), Nothing for a screen group; the employee screen reads it.</summary>
+    Public ReadOnly Property Opcao_Sistema As Segurancas
+        Get
+            Return If(Opcao, Me, Nothing)
+        End Get
+    End Property
+
+    ''' <summary>The option's description, as the security items list it (kept while the row is edited, not stored).</summary>
+    <NotMapped>
+    Public Property Descricao As String = ""
+
     Public Sub Seta_Funcionario(Funcionario As Integer)
         Me.Funcionario = Funcionario
     End Sub
@@ -134,6 +146,7 @@ Public Class Segurancas
     Public Sub Initialize_Opcao(Item As Object)
         Codigo = CInt(Item.Codigo)
         Grupo = CStr(Item.Grupo)
+        Descricao = CStr(Item.Descricao)
         Opcao = True
     End Sub
 

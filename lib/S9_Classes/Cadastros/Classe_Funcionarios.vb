@@ -44,6 +44,14 @@ Public Class Classe_Funcionarios
     ''' <summary>A condition every row of the searches must also meet, checked on the rows read.</summary>
     Public Property Pesquisa_Filtro_Obrigatorio As Func(Of Funcionarios, Boolean)
 
+    ''' <summary>
+    ''' The password typed in the register's box, stored protected as the "Nova Senha" dialog stores it (what the login
+    ''' check opens); the stored one, which the box shows when a row is read, stays as it is.
+    ''' </summary>
+    Public Sub Informar_Senha(Digitada As String)
+        If Digitada <> Linha.Senha Then Linha.Senha = JaltaRio_Funcoes.Extensoes_Criptografia_Shop8.Criptografa_Texto2(Digitada)
+    End Sub
+
 #Region "Filtros"
     Public Property Controlador_Filtro As Classe_Configuracoes_Filtros_Funcionarios
         Get
