@@ -1,3 +1,4 @@
+Imports System.ComponentModel.DataAnnotations.Schema
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
@@ -95,5 +96,9 @@ Public Class View_Prod_Serv_Grade
             SetProperty(_Ordem_Tamanho, value)
         End Set
     End Property
+
+    ''' <summary>The item's stock at the current branch, as the product register's grade lists it (not stored).</summary>
+    <NotMapped>
+    Public Property Estoque_Atual As Decimal
 
 End Class

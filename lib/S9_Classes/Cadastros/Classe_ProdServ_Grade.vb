@@ -27,13 +27,15 @@ Public Class Classe_ProdServ_Grade
 
     Private _Texto_Filtro As String = ""
 
-    ''' <summary>Reads the items of the product, by size and colour.</summary>
+    ''' <summary>Reads the items of the product, by size and colour, each with its stock at the current branch (as the F4 grade list gives it).</summary>
     Public Overrides Sub Pesquisar()
         Dim Produto As Integer? = Ordem_Prod_Serv
         Contexto_Lista = Nothing
         Inicia_Lista_Editavel()
+        Dim Estoques = Classe_Movimento_Prod_Serv_Grade.Estoques_Filial(Contexto_Lista, Ordem_Prod_Serv, Ordem_Filial_Atual())
         For Each Item In Contexto_Lista.Set(Of View_Prod_Serv_Grade)().Where(Function(G) G.Ordem_Prod_Serv = Produto).
                 OrderBy(Function(G) G.Codigo_Tamanho).ThenBy(Function(G) G.Codigo_Cor).ToList()
+            Item.Estoque_Atual = Classe_Movimento_Prod_Serv_Grade.Estoque(Estoques, Item.Ordem_Tamanho, Item.Ordem_Cor)
             Lista.Add(Item)
         Next
         Filtrar_Lista(_Texto_Filtro)

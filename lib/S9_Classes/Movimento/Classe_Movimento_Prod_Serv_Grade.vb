@@ -27,14 +27,23 @@ Public Class Classe_Movimento_Prod_Serv_Grade
         Dim Produto As Integer? = Ordem_Prod_Serv
         Dim Filial = Ordem_Filial_Atual()
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
-            ' The current branch's stock, as the stock detail counts it (Saldos, 3 places), without the other branches.
-            Dim Estoques = Classe_ProdServ_Detalhe_Estoque.Saldos(Classe_ProdServ_Detalhe_Estoque.Movimentacoes_Efetivadas(Contexto, Ordem_Prod_Serv, Filial).Where(Function(M) M.Ordem_Filial = Filial),
-                                                                  Enumerable.Empty(Of Integer)(), Ordem_Prod_Serv, 3)
+            Dim Estoques = Estoques_Filial(Contexto, Ordem_Prod_Serv, Filial)
             Dim Itens = Contexto.Set(Of Prod_Serv_Grade)().AsNoTracking().Where(Function(G) G.Ordem_Prod_Serv = Produto).ToList()
             Dim Nomes_Tamanhos = Contexto.Set(Of Tamanhos)().AsNoTracking().ToDictionary(Function(T) T.Ordem, Function(T) T.Nome)
             Dim Nomes_Cores = Contexto.Set(Of Cores)().AsNoTracking().ToDictionary(Function(C) C.Ordem, Function(C) C.Nome)
             Return Montar_Grade(Itens, Nomes_Tamanhos, Nomes_Cores, Estoques)
         End Using
+    End Function
+
+    ''' <summary>The branch's stock of the product by size and colour, as the stock detail counts it (Saldos, 3 places), without the other branches.</summary>
+    Public Shared Function Estoques_Filial(Contexto As S9DbContext, Ordem_Prod_Serv As Integer, Filial As Integer) As List(Of Classe_ProdServ_Detalhe_Estoque.Retorno_Busca)
+        Return Classe_ProdServ_Detalhe_Estoque.Saldos(Classe_ProdServ_Detalhe_Estoque.Movimentacoes_Efetivadas(Contexto, Ordem_Prod_Serv, Filial).Where(Function(M) M.Ordem_Filial = Filial),
+                                                      Enumerable.Empty(Of Integer)(), Ordem_Prod_Serv, 3)
+    End Function
+
+    ''' <summary>The stock of a size and colour among the lines given.</summary>
+    Public Shared Function Estoque(Estoques As IEnumerable(Of Classe_ProdServ_Detalhe_Estoque.Retorno_Busca), Ordem_Tamanho As Integer, Ordem_Cor As Integer) As Decimal
+        Return Estoques.Where(Function(E) E.Ordem_Tamanho = Ordem_Tamanho AndAlso E.Ordem_Cor = Ordem_Cor).Sum(Function(E) E.Estoque_Atual)
     End Function
 
     ''' <summary>The items with the names of their size and colour and their stock (of the lines given), by size and colour.</summary>
@@ -44,8 +53,7 @@ Public Class Classe_Movimento_Prod_Serv_Grade
             Dim Nome As String = Nothing
             Item.Nome_Tamanho = If(Tamanhos.TryGetValue(Item.Ordem_Tamanho, Nome), Nome, "")
             Item.Nome_Cor = If(Cores.TryGetValue(Item.Ordem_Cor, Nome), Nome, "")
-            Dim Tamanho = Item.Ordem_Tamanho, Cor = Item.Ordem_Cor
-            Item.Estoque = Estoques.Where(Function(E) E.Ordem_Tamanho = Tamanho AndAlso E.Ordem_Cor = Cor).Sum(Function(E) E.Estoque_Atual)
+            Item.Estoque = Estoque(Estoques, Item.Ordem_Tamanho, Item.Ordem_Cor)
         Next
         Return Itens.OrderBy(Function(I) I.Nome_Tamanho).ThenBy(Function(I) I.Nome_Cor).ToList()
     End Function
