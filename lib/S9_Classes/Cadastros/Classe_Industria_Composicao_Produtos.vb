@@ -28,7 +28,15 @@ Public Class Classe_Industria_Composicao_Produtos
     Public Sub New()
         AddHandler Detalhe_Produto.Valor_SalvarChanged, Sub() Pesquisar()
         AddHandler Detalhe_Componente.Valor_SalvarChanged, Sub() Preco_Unitario = Preco_Tabela(Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Componente))
+        AddHandler Componentes.CollectionChanged, Sub() Envia_Propriedade_Alterada("Custo_Total")
     End Sub
+
+    ''' <summary>The cost of one unit of the product: the sum of its components' quantity × price (the "Cálculo de Custo" tab).</summary>
+    Public ReadOnly Property Custo_Total As Decimal
+        Get
+            Return Componentes.Sum(Function(C) C.Preco_Total)
+        End Get
+    End Property
 
     Private _Tabelas_Preco As List(Of Tabelas_Preco)
     ''' <summary>The price tables the components are priced by.</summary>
@@ -57,6 +65,7 @@ Public Class Classe_Industria_Composicao_Produtos
                 Componente.Preco_Unitario = Preco(Precos, Componente.Ordem_Prod_Serv_Componente)
             Next
             Preco_Unitario = Preco(Precos, Digitado)
+            Envia_Propriedade_Alterada("Custo_Total")
         End Set
     End Property
 
@@ -174,6 +183,7 @@ Public Class Classe_Industria_Composicao_Produtos
         Dim Componente As New Componente_Composicao With {.Ordem_Prod_Serv_Componente = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Componente), .Codigo = CStr(Detalhe_Componente.Valor_Chave),
                                                           .Nome = CStr(Detalhe_Componente.Valor_Detalhe), .Quantidade = Quantidade, .Preco_Unitario = Preco_Unitario}
         Adicionar(Componentes, Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Produto), Componente)
+        Envia_Propriedade_Alterada("Custo_Total")
         Detalhe_Componente.Inicializar()
         Quantidade = 0
         Preco_Unitario = 0
