@@ -55,7 +55,7 @@ Public Class Tela_Rel_Movimentacao_Por_Operacao
             Case Key.P
                 If Bool_Ctrl Then
                     ' Ctrl+P is ignored while the print button is disabled.
-                    If BtnImprimir.IsEnabled Then btnImprimir_Click()
+                    If BtnImprimir.IsEnabled Then _Btn_Imprimir_Click()
                 Else
                     e.Handled = False
                 End If

@@ -46,12 +46,9 @@ Public Class Tela_Rel_Produtos_Comprar
             Me.Cursor = Cursors.AppStarting
             Ocupado = True
 
+            ' The screen's choices are kept for the next time; the print handler (Botao_Imprimir) prints.
             Controlador.Gravar_Configuracoes(False)
-
-            ' Cleared before Exibir so the message is not shown while the screen is still marked
-            ' busy.
             Ocupado = False
-            Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", "Arquivo salvo com sucesso.", CallBack_Opcional:=Nothing)
 
         Catch ex As Validacao.Campo_Obrigatorio_Branco
             Me.Cursor = Cursors.Arrow
@@ -205,6 +202,7 @@ Public Class Tela_Rel_Produtos_Comprar
                     If btnImprimir.IsEnabled Then
 
                         btnImprimir_Click()
+                        Botao_Imprimir(btnImprimir, Nothing)
                     End If
                 Else
                     e.Handled = False

@@ -20,7 +20,7 @@ Partial Public Class Tela_Rel_Produtos_Sem_Movimentacao
     ''' Prints the products-without-movement report. The search, log and print all run inside Try,
     ''' so any failure hides the wait animation.
     ''' </summary>
-    Private Async Function _Btn_Imprimir_Click() As Task Handles B_Imprimir.Click
+    Private Async Function _Btn_Imprimir_Click() As Task
 
         'Animação espera
         Dim ctrlEspera = New Espera_Circular

@@ -41,6 +41,8 @@ Public Class Tela_Rel_Produtos_Sem_Movimentacao
             Exit Sub
         End If
 
+        ' The fields checked once, the report is printed (Ctrl+P comes here too), then the mark-inactive page shows.
+        Await _Btn_Imprimir_Click()
         Dim tela_ajuda = Slider_Relatorio.Retorna_UserControl(Of Ajuda_Marcar_Produtos_Como_Inativos)
         Slider_Relatorio.Seleciona_UserControl(tela_ajuda, Nothing)
 
