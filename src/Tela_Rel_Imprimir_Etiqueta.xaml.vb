@@ -101,16 +101,9 @@ Public Class Tela_Rel_Imprimir_Etiqueta
                 Throw New Campo_Obrigatorio_Branco("Layout")
             End If
 
+            ' The controller's completion and error, handled once below, hide this print's wait.
+            _Espera_Impressao = Espera
             Controlador.Imprimir(Controlador.Ordem_Layout_Selecionado)
-
-
-            AddHandler Controlador.Ocorreu_Erro, Sub(ex)
-                                                     Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, tamanho:=Tamanhos_Dialogo_Modal.Medio_Texto_Pequeno, callback:=Sub() Modulo_Animacoes.Ocultar_Tela(Espera))
-                                                 End Sub
-
-            AddHandler Controlador.Concluiu_Impressao, Sub()
-                                                           Modulo_Animacoes.Ocultar_Tela(Espera)
-                                                       End Sub
 
             Dim Acao As String = "Imprimiu relatório"
             Log.Escrever(Modulo.WPF, Telas.Rel_Etiqueta_Selecionar, Acao_INTERMEDIARIO.Conteudo_Relatorio_Impresso, Acao)
@@ -127,6 +120,18 @@ Public Class Tela_Rel_Imprimir_Etiqueta
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, tamanho:=Tamanhos_Dialogo_Modal.Medio_Texto_Pequeno, controle:=Controle, callback:=Sub() Modulo_Animacoes.Ocultar_Tela(Espera))
         End Try
 
+    End Sub
+
+    ''' <summary>The wait shown by the print running.</summary>
+    Private _Espera_Impressao As Espera_Circular
+
+    Private Sub _Controlador_Ocorreu_Erro(ex As Exception) Handles _Controlador.Ocorreu_Erro
+        Dim Espera = _Espera_Impressao
+        Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, tamanho:=Tamanhos_Dialogo_Modal.Medio_Texto_Pequeno, callback:=Sub() Modulo_Animacoes.Ocultar_Tela(Espera))
+    End Sub
+
+    Private Sub _Controlador_Concluiu_Impressao() Handles _Controlador.Concluiu_Impressao
+        Modulo_Animacoes.Ocultar_Tela(_Espera_Impressao)
     End Sub
 
 #End Region
