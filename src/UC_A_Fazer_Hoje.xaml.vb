@@ -107,8 +107,8 @@ Public Class UC_A_Fazer_Hoje
 
         If Not TypeOf e.OriginalSource Is Button Then Exit Sub
 
-        ' The containing list item's DataContext is the clicked row's view.
-        Dim _View_A_Fazer As View_Aviso_A_Fazer = CType(JaltaRio_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of JaltaRioControls.JaltaRioListBoxItem)(e.OriginalSource, Nothing), FrameworkElement).DataContext
+        ' The containing list item's DataContext is the clicked row (the notice lists A_Fazer rows).
+        Dim _View_A_Fazer As A_Fazer = CType(JaltaRio_Funcoes.Arvore_Visual.Localiza_Visual_Parent(Of JaltaRioControls.JaltaRioListBoxItem)(e.OriginalSource, Nothing), FrameworkElement).DataContext
 
         If _View_A_Fazer Is Nothing Then Exit Sub
 

@@ -5,6 +5,11 @@ Public Class JaltaRioListBox
     Inherits ListBox
     Implements IJaltaRioControleBasico, IControle_Text_Align
 
+    ''' <summary>Os itens da lista ficam em JaltaRioListBoxItem, que as telas procuram ao redor de um botão clicado.</summary>
+    Protected Overrides Function GetContainerForItemOverride() As DependencyObject
+        Return New JaltaRioListBoxItem
+    End Function
+
     ''' <summary>Seleciona o item da posição e põe o foco nele.</summary>
     Public Sub Seta_Foco_Item(Indice As Integer)
         Seta_Foco_Item(Nothing, Indice)
