@@ -106,18 +106,21 @@ Public Class UC_Manutencao_Mensagens_Define_Manter
             Manter_Periodo_Final = IdealSoftDatePicker_Final.Data_Selecionada
         End If
 
+        ' A box ticked keeps by its value, which the rule (Valida_Campos_Gerenciador) checks; none ticked keeps nothing.
         With _Controlador_Mensagens
-            .Check_Tudo = False
-            .Check_Quantidade = Manter_Quantidade > 0
+            .Selecionado_Lista_Pastas = New Classe_Mensagens.Pasta_Gerenciador With {.Pasta = _Pasta_Selecionada}
+            .Check_Quantidade = CheckBox_Quantidade.IsChecked = True
             .Quantidade_Mensagens_Manter = Manter_Quantidade
-            .Check_Dias = Manter_Dias > 0
+            .Check_Dias = CheckBox_Dias.IsChecked = True
             .Quantidade_Dias_Manter = Manter_Dias
-            .Check_Periodo = Manter_Periodo_Inicial.HasValue AndAlso Manter_Periodo_Final.HasValue
+            .Check_Periodo = CheckBox_Periodo.IsChecked = True
+            .Check_Tudo = Not (.Check_Quantidade OrElse .Check_Dias OrElse .Check_Periodo)
             .Data_Inicio_Manter = Manter_Periodo_Inicial
             .Data_Fim_Manter = Manter_Periodo_Final
         End With
 
         Try
+            _Controlador_Mensagens.Valida_Campos_Gerenciador()
             Button_Continuar.IsEnabled = False
             Await _Controlador_Mensagens.Apagar_Mensagens(_Ordem_Funcionario, _Pasta_Selecionada)
         Catch ex As Exception

@@ -88,6 +88,23 @@ Public Class Mensagens_Testes
         Assert.Equal({3, 2, 1}, Controlador.Mensagens_A_Apagar(Mensagens, Hoje))
     End Sub
 
+    ''' <summary>The upkeep refuses a keep box ticked with no number, whatever other box holds one; none ticked keeps nothing.</summary>
+    <Fact>
+    Public Sub Manutencao_Recusa_Opcao_De_Manter_Marcada_Sem_Numero()
+        Dim Controlador As New Classe_Mensagens With {.Selecionado_Lista_Pastas = New Classe_Mensagens.Pasta_Gerenciador With {.Pasta = "Recebidas"},
+                                                      .Check_Quantidade = True, .Quantidade_Mensagens_Manter = 10, .Check_Dias = True, .Quantidade_Dias_Manter = 0}
+        Dim Erro = Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco)(Sub() Controlador.Valida_Campos_Gerenciador())
+        Assert.Equal("Dias a manter", Erro.Nome_Campo)
+
+        Controlador.Quantidade_Dias_Manter = 30
+        Controlador.Valida_Campos_Gerenciador()
+        Controlador.Check_Quantidade = False
+        Controlador.Check_Dias = False
+        Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco)(Sub() Controlador.Valida_Campos_Gerenciador())
+        Controlador.Check_Tudo = True
+        Controlador.Valida_Campos_Gerenciador()
+    End Sub
+
     <Fact>
     Public Sub A_Grade_Das_Mensagens_Recebe_Uma_Vista_Nova_A_Cada_Lista_Pesquisada()
         Dim Controlador As New Classe_Mensagens

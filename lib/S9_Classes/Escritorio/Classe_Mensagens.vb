@@ -691,11 +691,10 @@ Public Class Classe_Mensagens
     Public Sub Valida_Campos_Gerenciador()
         If Selecionado_Lista_Pastas Is Nothing Then Throw New Campo_Obrigatorio_Branco("Pasta", "Selecione a pasta.")
         If Check_Tudo Then Exit Sub
-        If Check_Quantidade Then
-            If Quantidade_Mensagens_Manter < 1 OrElse Quantidade_Mensagens_Manter > 999999999 Then Throw New Campo_Obrigatorio_Branco("Quantidade mensagens", "Informe quantas mensagens manter (entre 1 e 999999999).")
-        ElseIf Check_Dias Then
-            If Quantidade_Dias_Manter < 1 OrElse Quantidade_Dias_Manter > 999999999 Then Throw New Campo_Obrigatorio_Branco("Dias a manter", "Informe quantos dias manter (entre 1 e 999999999).")
-        Else
+        ' Each rule marked is checked (the upkeep screen marks several at once); with none marked, the period's.
+        If Check_Quantidade AndAlso (Quantidade_Mensagens_Manter < 1 OrElse Quantidade_Mensagens_Manter > 999999999) Then Throw New Campo_Obrigatorio_Branco("Quantidade mensagens", "Informe quantas mensagens manter (entre 1 e 999999999).")
+        If Check_Dias AndAlso (Quantidade_Dias_Manter < 1 OrElse Quantidade_Dias_Manter > 999999999) Then Throw New Campo_Obrigatorio_Branco("Dias a manter", "Informe quantos dias manter (entre 1 e 999999999).")
+        If Check_Periodo OrElse Not (Check_Quantidade OrElse Check_Dias) Then
             If Not Data_Inicio_Manter.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Inicial")
             If Not Data_Fim_Manter.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Final")
             If Data_Inicio_Manter.Value > Data_Fim_Manter.Value Then Throw New Campo_Incorreto("Data Inicial", "A data inicial deve ser anterior à data final.")
