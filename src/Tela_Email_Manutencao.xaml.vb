@@ -130,23 +130,29 @@ Partial Public Class EmailMaintenanceScreen
     End Sub
     Private Async Sub Imprimir()
         Dim Conexao_NPGSQL As New S9_Funcoes.Criptografia_Inject_SQL
-        Conexao_NPGSQL.Abre_Conexao_NPGSQL()
-        ' empresa_codigo is compared as text, which is why the company code is passed through
-        ' CStr. The update only touches rows of the logged-in company.
-        Dim Sql As String = " UPDATE emails_enviados SET impresso = TRUE WHERE empresa_codigo::text = @pempresa and ordem = @pordem"
-        Dim Command_NPGSQL = Conexao_NPGSQL.Prepara_Comando_ParamentrosNpgSQL(Sql, Conexao_NPGSQL.Con)
-        Command_NPGSQL.Parameters.AddWithValue("@pempresa", CStr(Ambiente.Login.Empresa_Selecionada.Codigo))
-        Command_NPGSQL.Parameters.AddWithValue("@pordem", -1)
-        Dim Selecionados As New List(Of View_Emails_Enviados)(From Item As View_Emails_Enviados In Me.DataGrid_Emails.SelectedItems)
-        ' The row is marked printed only when exactly one e-mail is selected. Zero or several
-        ' selections show a message and run no update. The connection is closed on both paths.
-        If Selecionados.Count = 1 Then
-            Command_NPGSQL.Parameters("@pordem").Value = Selecionados(0).Ordem
-            Command_NPGSQL.ExecuteNonQuery()
-        Else
-            Call S9_Funcoes.Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Email", "Selecione um email para ser impresso !", Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, Me.B_Imprimir_Email, Nothing, "", TextAlignment.Center, False, True, False)
-        End If
-        Conexao_NPGSQL.Fecha_Conexao_NPgSQL()
+        Try
+            Conexao_NPGSQL.Abre_Conexao_NPGSQL()
+            ' empresa_codigo is compared as text, which is why the company code is passed through
+            ' CStr. The update only touches rows of the logged-in company.
+            Dim Sql As String = " UPDATE emails_enviados SET impresso = TRUE WHERE empresa_codigo::text = @pempresa and ordem = @pordem"
+            Dim Command_NPGSQL = Conexao_NPGSQL.Prepara_Comando_ParamentrosNpgSQL(Sql, Conexao_NPGSQL.Con)
+            Command_NPGSQL.Parameters.AddWithValue("@pempresa", CStr(Ambiente.Login.Empresa_Selecionada.Codigo))
+            Command_NPGSQL.Parameters.AddWithValue("@pordem", -1)
+            Dim Selecionados As New List(Of View_Emails_Enviados)(From Item As View_Emails_Enviados In Me.DataGrid_Emails.SelectedItems)
+            ' The row is marked printed only when exactly one e-mail is selected. Zero or several
+            ' selections show a message and run no update. The connection is closed on both paths.
+            If Selecionados.Count = 1 Then
+                Command_NPGSQL.Parameters("@pordem").Value = Selecionados(0).Ordem
+                Command_NPGSQL.ExecuteNonQuery()
+            Else
+                Call S9_Funcoes.Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Email", "Selecione um email para ser impresso !", Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, Me.B_Imprimir_Email, Nothing, "", TextAlignment.Center, False, True, False)
+            End If
+        Catch ex As Exception
+            ' No connection setting, a server not reached, a table missing: the message says which.
+            S9_Funcoes.Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Email", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Me.B_Imprimir_Email, Nothing, "", TextAlignment.Center, False, True, False)
+        Finally
+            Conexao_NPGSQL.Fecha_Conexao_NPgSQL()
+        End Try
 
     End Sub
     Public Sub Insere_Espera_Circular_Pesquisa()

@@ -38,6 +38,8 @@ Class Application
         Ambiente.Banco_Dados.Conexao_Shop9_CEP = If(Configuracoes("Conexao_CEP"), "")
         Ambiente.Banco_Dados.Conexao_Shop8 = If(Configuracoes("Conexao_Anterior"), "")
         Ambiente.Banco_Dados.Caminho_ArqID = If(Configuracoes("Caminho_ArqID"), "")
+        Ambiente.Banco_Dados.Conexao_PostgreSQL = If(Configuracoes("Conexao_PostgreSQL"), "")
+        Ambiente.Login.Empresa_Selecionada.Codigo = If(Configuracoes("Empresa"), "")
         Ambiente.Banco_Dados.Base_OffLine = False
         Ambiente.Sistema.StartUpPath = AppDomain.CurrentDomain.BaseDirectory
         Boolean.TryParse(Configuracoes("Fiscal"), Ambiente.Fiscal.Geral.Executando_Fiscal)

@@ -1,21 +1,31 @@
+Imports Npgsql
+Imports S9_Ambiente
+
 ''' <summary>
-''' STAND-IN for the connection to the PostgreSQL database of the program's other edition, a server outside this
-''' program: it is not reached, so opening the connection fails and nothing is read or written there.
+''' The connection to the PostgreSQL database of the program's other edition, on the server its setting names
+''' (Conexao_PostgreSQL, Ambiente.Banco_Dados): opened, its commands prepared with their parameters, closed.
 ''' </summary>
 Public Class Criptografia_Inject_SQL
 
-    ''' <summary>The open connection (none: the other database is not reached).</summary>
-    Public ReadOnly Property Con As Object = Nothing
+    ''' <summary>The open connection.</summary>
+    Public ReadOnly Property Con As NpgsqlConnection
 
+    ''' <summary>Opens the connection; refused while the setting names no database.</summary>
     Public Sub Abre_Conexao_NPGSQL()
-        Throw New Exception("Não foi possível comunicar com o banco de dados da outra edição. Nada foi gravado nele.")
+        If String.IsNullOrWhiteSpace(Ambiente.Banco_Dados.Conexao_PostgreSQL) Then
+            Throw New Exception("Informe a conexão com o banco de dados PostgreSQL da outra edição (Conexao_PostgreSQL) no arquivo de configurações.")
+        End If
+        _Con = New NpgsqlConnection(Ambiente.Banco_Dados.Conexao_PostgreSQL)
+        _Con.Open()
     End Sub
 
-    Public Function Prepara_Comando_ParamentrosNpgSQL(Sql As String, Conexao As Object) As Object
-        Throw New Exception("Não foi possível comunicar com o banco de dados da outra edição. Nada foi gravado nele.")
+    ''' <summary>The command of Sql on the connection; its values go in as parameters.</summary>
+    Public Function Prepara_Comando_ParamentrosNpgSQL(Sql As String, Conexao As NpgsqlConnection) As NpgsqlCommand
+        Return New NpgsqlCommand(Sql, Conexao)
     End Function
 
     Public Sub Fecha_Conexao_NPgSQL()
+        If Con IsNot Nothing Then Con.Dispose()
     End Sub
 
 End Class

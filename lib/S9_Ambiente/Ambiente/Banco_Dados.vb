@@ -18,6 +18,9 @@ Partial Public Module Ambiente
         ''' <summary>Postcode (CEP) database.</summary>
         Public Shared Property Conexao_Shop9_CEP As String = ""
 
+        ''' <summary>Connection string of the other edition's PostgreSQL database (Npgsql form), where sent e-mails are marked printed.</summary>
+        Public Shared Property Conexao_PostgreSQL As String = ""
+
         ''' <summary>Path of the file the data context reads the model identification from.</summary>
         Public Shared Property Caminho_ArqID As String = ""
 

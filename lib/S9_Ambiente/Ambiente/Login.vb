@@ -1,9 +1,17 @@
 Partial Public Module Ambiente
 
     ''' <summary>
-    ''' STAND-IN for the company login of the program's other edition, which this program does not hold: there is
-    ''' no such login here (Nothing).
+    ''' The company login of the program's other edition: the company whose rows that edition's PostgreSQL database
+    ''' holds, its code read by the start from the settings (Empresa).
     ''' </summary>
-    Public ReadOnly Property Login As Object = Nothing
+    Public Class Login
+
+        Public Shared ReadOnly Property Empresa_Selecionada As New Empresa
+
+        Public Class Empresa
+            Public Property Codigo As String = ""
+        End Class
+
+    End Class
 
 End Module
