@@ -38,16 +38,15 @@ Public Class UC_Remover_Usuarios_Contra_Senha
             ' Runs before logging, so a failure here writes no log and shows the error instead.
             Tela_Pai.Controlador.Desconectar_Usuarios_Ativos(True)
 
-            ' Records which machine and session triggered the disconnect.
+            ' Records which computer triggered the disconnect, as the automatic disconnect logs it.
             Gravar_Log(Modulo_Log.Configuracoes,
                        Enumerador.Tela_Origem_Logs.Manutencao,
                        Tipo_Log.Cancelamento,
                        Nivel_Log.Minimo,
-                        "Todos usuários foram desconectados manualmente pelo MAC " & Tela_Pai.Controlador.Linha.MAC,
+                        "Todos usuários foram desconectados manualmente pelo MAC " & Ambiente.Computador_Atual.MAC_Address,
                         , ,
-                        "Computador: " & Tela_Pai.Controlador.Linha.Micro &
-                         ", Sistema: " & Tela_Pai.Controlador.Linha.Sistema &
-                         ", Data de Login: " & Tela_Pai.Controlador.Linha.Data_Login,
+                        "Computador: " & System.Environment.MachineName &
+                         ", Sistema: " & Tela_Pai.Controlador.Tipo_Sistema,
                         S9_Ambiente.Ambiente.Filial_Atual.Instancia.Ordem)
 
             Dialogo_Modal.Mostrar("Atenção", "Todos usuários foram desconectados. Saia e entre novamente no sistema.",
