@@ -41,14 +41,25 @@ Public Class Ordem_Verificacao_Licenca
         ' 4. Per-branch release: a branch without a valid release opens its release screen; not released, the program closes.
         If Not Liberar_Filiais() Then Return False
 
-        ' 5. Active users: with the licence's users all connected elsewhere, the list of them is shown (where they can
-        ' be disconnected); still full after it, the program closes. Then this computer's session is written.
-        If Controlador.Linha.Usuarios > 0 AndAlso Usuarios.Qtde_Outros_Usuarios() >= Controlador.Linha.Usuarios Then
-            Usuarios_Ativos()
-            If Usuarios.Qtde_Outros_Usuarios() >= Controlador.Linha.Usuarios Then Return False
-        End If
+        ' 5. Active users; then this computer's session is written.
+        If Not Verificar_Usuarios(Controlador, Fiscal, Usuarios, Usuarios_Ativos) Then Return False
         Usuarios.Registrar_Sessao()
 
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' The seat check: the users the licence data allow (none without a confirmed licence: the check does not pass);
+    ''' with them all connected elsewhere, the list of them is shown (Usuarios_Ativos, where they can be disconnected),
+    ''' and still full after it, the check does not pass.
+    ''' </summary>
+    Public Shared Function Verificar_Usuarios(Controlador As Classe_Geral, Fiscal As Boolean, Usuarios As Classe_Usuarios_Ativos, Usuarios_Ativos As Action) As Boolean
+        Dim Licenciados = Controlador.Usuarios_Licenciados(Fiscal)
+        If Licenciados <= 0 Then Return False
+        If Usuarios.Qtde_Outros_Usuarios() >= Licenciados Then
+            Usuarios_Ativos()
+            If Usuarios.Qtde_Outros_Usuarios() >= Licenciados Then Return False
+        End If
         Return True
     End Function
 

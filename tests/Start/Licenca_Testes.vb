@@ -31,4 +31,17 @@ Public Class Licenca_Testes
         Assert.Equal({"Série"}, Abertas)
     End Sub
 
+    ''' <summary>The seat check takes the users from a confirmed licence's data: an unconfirmed one, or none given, lets no one in (0 does not pass).</summary>
+    <Fact>
+    Public Sub Usuarios_Da_Licenca_Nao_Confirmada_Ou_Zero_Nao_Passam()
+        Dim Controlador As New Classe_Geral With {.Linha = New Geral With {.Ordem = 1, .Numero_Serie_Completo = "ABC123DEF4561234", .Codigo_Liberacao = "XYZ", .Usuarios = 5}}
+        Dim Lista_Mostrada = False
+        Dim Usuarios As New Classe_Usuarios_Ativos(Classe_Usuarios_Ativos.Tipos_Sistema.Retaguarda)
+
+        Assert.False(S9_Inicio.Ordem_Verificacao_Licenca.Verificar_Usuarios(Controlador, False, Usuarios, Sub() Lista_Mostrada = True))
+        Controlador.Linha.Usuarios = 0
+        Assert.False(S9_Inicio.Ordem_Verificacao_Licenca.Verificar_Usuarios(Controlador, False, Usuarios, Sub() Lista_Mostrada = True))
+        Assert.False(Lista_Mostrada)
+    End Sub
+
 End Class

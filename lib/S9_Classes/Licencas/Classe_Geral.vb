@@ -65,6 +65,11 @@ Public Class Classe_Geral
         Return CInt((Linha.Data_Validade_Corporate.Value.Date - Date.Today).TotalDays)
     End Function
 
+    ''' <summary>The users a confirmed licence's data allow at once (Geral.Usuarios); none for an unconfirmed one.</summary>
+    Public Function Usuarios_Licenciados(Fiscal As Boolean) As Integer
+        Return If(Numero_Serie_Valido AndAlso Codigo_Liberacao_Valido(Fiscal), Linha.Usuarios, 0)
+    End Function
+
     ''' <summary>
     ''' Puts the edition of a confirmed licence into the environment (Seguranca, Sistema); an unconfirmed or expired
     ''' one turns every edition switch off.
