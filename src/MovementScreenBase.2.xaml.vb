@@ -418,6 +418,9 @@ Partial Public MustInherit Class MovementScreenBase
         End If
     End Sub
 
+    ''' <summary>The movement's effected flags as the running save found them (Realiza_Gravacao).</summary>
+    Private _Efetivado_Inicio_Gravacao As S9_Classes.Efetivado_Inicio_Gravacao
+
     ''' <summary>
     ''' Each failed rule throws. The message reaches the user through the catch blocks in
     ''' Realiza_Gravacao.
@@ -440,12 +443,10 @@ Partial Public MustInherit Class MovementScreenBase
         End If
 
         ' A movement with stock or finances already posted cannot be changed, except in the
-        ' receive flow.
+        ' receive flow. The flags are those the movement had when this save started: the save itself sets them for an
+        ' operation that effects on saving.
         If Not _Iniciado_Receber Then
-            If Controlador_Movimento.Linha.Efetivado_Estoque _
-            OrElse Controlador_Movimento.Linha.Efetivado_Financeiro Then
-                Throw New InvalidOperationException("Essa " & Controlador_Movimento.Entrada_Saida_Minusculo & " já está efetivada e não é possível alterá-la.")
-            End If
+            _Efetivado_Inicio_Gravacao.Verificar(Controlador_Movimento.Entrada_Saida_Minusculo)
         End If
 
         ' Fixed-asset operations, incoming or outgoing, require the loan settlement date.
@@ -561,6 +562,7 @@ Partial Public MustInherit Class MovementScreenBase
     Protected Overridable Async Sub Realiza_Gravacao()
 
         Dim Gravou As Boolean = False
+        _Efetivado_Inicio_Gravacao = New S9_Classes.Efetivado_Inicio_Gravacao(Controlador_Movimento.Linha)
         Try
             Iniciou_Realiza_Gravacao()
             Dim continuar As Boolean = True
@@ -744,6 +746,8 @@ Partial Public MustInherit Class MovementScreenBase
             If _Espera_Gravacao IsNot Nothing Then Ocultar_Tela(_Espera_Gravacao, 200, 0, True, Nothing, False)
             _Espera_Gravacao = Nothing
             _Iniciado_Gravacao = False
+            ' A save that did not end leaves the movement as it was: the flags it set are taken back.
+            If Not Gravou Then _Efetivado_Inicio_Gravacao.Restaurar(Controlador_Movimento.Linha, Controlador_Movimento.Controlador_Itens.Lista_Produtos_Sem_Excluidos)
             Finalizou_Realiza_Gravacao(Gravou)
             _Iniciado_Receber = False
         End Try

@@ -330,7 +330,17 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
 
     Protected Overridable Async Sub Realiza_Gravacao()
-        Finalizou_Realiza_Gravacao(Await Realiza_GravacaoAsync())
+        Dim Sucesso As Boolean = False
+        Try
+            Sucesso = Await Realiza_GravacaoAsync()
+        Catch ex As Exception
+            ' A save that fails on its way ends as the others do: the screen enabled again, the waiting
+            ' indicator closed and another save allowed.
+            Me.IsEnabled = True
+            Finalizar_Espera_Gravacao()
+            Exibir_Dialogo("Atenção", ex.Message)
+        End Try
+        Finalizou_Realiza_Gravacao(Sucesso)
     End Sub
 
     ''' <summary>
@@ -351,21 +361,28 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     ''' indicator and clears _Iniciado_Gravacao, and without it Iniciar_Gravacao refuses every later
     ''' save.
     ''' </summary>
+    ''' <summary>
+    ''' The end step of every save (CallBack_Finalizar): closes the waiting indicator and clears _Iniciado_Gravacao.
+    ''' The indicator closed is the one taken here, as the field is cleared before its animation ends.
+    ''' </summary>
+    Private Sub Finalizar_Espera_Gravacao()
+        If _Espera_Gravacao IsNot Nothing Then
+            Dim Espera = _Espera_Gravacao
+            Ocultar_Tela(Espera, , , True, Sub()
+                                               Espera.Fechado = True
+                                           End Sub)
+
+            _Espera_Gravacao = Nothing
+        End If
+
+        _Iniciado_Gravacao = False
+
+    End Sub
+
     Private Async Function Realiza_GravacaoAsync() As Task(Of Boolean)
         Iniciou_Realiza_Gravacao()
 
-        Dim CallBack_Finalizar As CallBack_Opcional = Sub()
-                                                          If _Espera_Gravacao IsNot Nothing Then
-                                                              Ocultar_Tela(_Espera_Gravacao, , , True, Sub()
-                                                                                                           _Espera_Gravacao.Fechado = True
-                                                                                                       End Sub)
-
-                                                              _Espera_Gravacao = Nothing
-                                                          End If
-
-                                                          _Iniciado_Gravacao = False
-
-                                                      End Sub
+        Dim CallBack_Finalizar As CallBack_Opcional = AddressOf Finalizar_Espera_Gravacao
 
         Close_FormasPagamentoMenuFiscal()
 

@@ -181,6 +181,13 @@ Public Class Movimento_Saida_Testes
                           New Movimento With {.Ordem_Filial = 2, .Sequencia = 40}}.AsQueryable()
         Assert.Equal(8, Classe_Movimento.Proxima_Sequencia(Movimentos, 1))
         Assert.Equal(1, Classe_Movimento.Proxima_Sequencia(Movimentos, 3))
+        ' On the database the server gives the highest number: the branch's rows are not read one by one.
+        Dim Sql = Consultas_Traduzidas_Testes.Comandos(Sub()
+                                                           Using Contexto As New S9DbContext(Sem_Servidor.Conexao)
+                                                               Assert.Equal(1, Classe_Movimento.Proxima_Sequencia(Contexto.Set(Of Movimento)(), 1))
+                                                           End Using
+                                                       End Sub)
+        Assert.Contains("MAX(", Assert.Single(Sql))
     End Sub
 
     <Fact>
@@ -194,6 +201,38 @@ Public Class Movimento_Saida_Testes
         Venda.Linha.Efetivado_Financeiro = True
         Venda.Controlador_Itens.Linha = New Movimento_Item_Saida With {.Quantidade = 1D, .Preco_Unitario = 5D}
         Assert.Throws(Of S9_Excecao.Excecoes.Movimento.Movimentacao_Ja_Efetivada)(Sub() Venda.Adiciona_Prod_Serv(False))
+    End Sub
+
+    ''' <summary>
+    ''' F2 on a new sale whose operation effects on saving: the save marks the stock with its items and the finance
+    ''' effected, and its check (Validar_Movimento) refuses only a movement effected before the save started; a save that
+    ''' fails takes the flags back, and items can be added again.
+    ''' </summary>
+    <Fact>
+    Public Sub Gravar_Venda_Nova_Aceita_A_Efetivacao_Que_A_Propria_Gravacao_Marca()
+        Dim Venda As New Classe_Movimento_Saida_Tela_Saida(True)
+        Venda.Linha = New Movimento
+        Assert.False(Venda.Linha.Efetivado_Estoque.Value)
+        Venda.Controlador_Itens.Linha = New Movimento_Item_Saida With {.Quantidade = 2D, .Preco_Unitario = 10D}
+        Venda.Adiciona_Prod_Serv(False)
+        Dim Itens = Venda.Controlador_Itens.Lista_Produtos_Sem_Excluidos
+
+        Dim Inicio As New Efetivado_Inicio_Gravacao(Venda.Linha)
+        Classe_Movimento.Marcar_Estoque_Efetivado(Venda.Linha, Itens, True)
+        Venda.Linha.Efetivado_Financeiro = True
+        Inicio.Verificar("saída")
+
+        Inicio.Restaurar(Venda.Linha, Itens)
+        Assert.False(Venda.Linha.Efetivado_Estoque.Value)
+        Assert.False(Venda.Linha.Efetivado_Financeiro)
+        Assert.Equal(0D, Itens.Single().Linha_Banco_Dados.Estoque_Efetivado)
+        Venda.Controlador_Itens.Linha = New Movimento_Item_Saida With {.Quantidade = 1D, .Preco_Unitario = 5D}
+        Venda.Adiciona_Prod_Serv(False)
+        Assert.Equal(2, Venda.Controlador_Itens.Lista_Sem_Excluidos.Count)
+
+        Dim Efetivada As New Movimento With {.Efetivado_Estoque = True}
+        Assert.Equal("Essa saída já está efetivada e não é possível alterá-la.",
+                     Assert.Throws(Of InvalidOperationException)(Sub() Call New Efetivado_Inicio_Gravacao(Efetivada).Verificar("saída")).Message)
     End Sub
 
 End Class

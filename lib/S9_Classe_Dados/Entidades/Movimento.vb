@@ -287,7 +287,7 @@ Public Class Movimento
         End Set
     End Property
 
-    Private _Efetivado_Estoque As Boolean?
+    Private _Efetivado_Estoque As Boolean? = False
     Public Property Efetivado_Estoque As Boolean?
         Get
             Return _Efetivado_Estoque
