@@ -345,6 +345,19 @@ Partial Public MustInherit Class MovementScreenBase
 
         End If
 
+        ' What was typed must cover the total before the save starts: with nothing typed there is no settlement to effect.
+        If Not Controlador_Movimento.Linha.Efetivado_Financeiro Then
+            Try
+                _UC_Recebimento_Pagamento.Controlador.Validar_Dados()
+            Catch ex As S9_Excecao.Excecoes.Validacao.Campo_Incorreto
+                S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(_Espera_Gravacao, 300, , , AddressOf MoveFocusToNextStep)
+                _Espera_Gravacao = Nothing
+                e.Sucesso = False
+                S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, B_Fechar_Titulo:=True, Cor_Fundo:=Tela_Saidas_V2_Cor_Erro, Tamanho_Dialogo:=S9_Funcoes.Tamanhos_Dialogo_Modal.Pequeno_Sem_Titulo)
+                Exit Sub
+            End Try
+        End If
+
         ' The flag is set before Realiza_Gravacao, so a repeated confirmation during the save
         ' exits at the guard above.
         _Iniciado_Receber = True
