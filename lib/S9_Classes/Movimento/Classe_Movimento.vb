@@ -791,9 +791,12 @@ Public MustInherit Class Classe_Movimento
         Linha.Tipo_Operacao = Tipo
     End Sub
 
-    ''' <summary>The number (Sequencia) of a new movement of the branch: the branch's highest number, plus one.</summary>
+    ''' <summary>
+    ''' The number (Sequencia) of a new movement of the branch: the branch's highest number, plus one. Queryable.Max is
+    ''' named so that the server gives the highest number (the extension form binds to the in-memory Max).
+    ''' </summary>
     Public Shared Function Proxima_Sequencia(Movimentos As IQueryable(Of Movimento), Ordem_Filial As Integer) As Integer
-        Return If(Movimentos.Where(Function(M) M.Ordem_Filial = Ordem_Filial).Max(Function(M) CType(M.Sequencia, Integer?)), 0) + 1
+        Return If(Queryable.Max(Movimentos.Where(Function(M) M.Ordem_Filial = Ordem_Filial), Function(M) CType(M.Sequencia, Integer?)), 0) + 1
     End Function
 
     ''' <summary>
