@@ -956,7 +956,12 @@ Public Class Tela_Movimento_Entrada
     ''' </summary>
     Private Async Sub Desefetivar()
 
-        Await Classe_Movimento_Tela_Saida.Desefetivar(Controlador_Movimento, Me)
+        Try
+            Await Classe_Movimento_Tela_Saida.Desefetivar(Controlador_Movimento, Me)
+        Catch ex As Exception
+            ' A refusal (an account the entry made was settled since) is told, and nothing is undone.
+            S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, B_Fechar_Titulo:=True, Tamanho_Dialogo:=S9_Funcoes.Tamanhos_Dialogo_Modal.Pequeno_Sem_Titulo)
+        End Try
 
     End Sub
 
