@@ -111,6 +111,10 @@ Public Class UC_Encomenda_Pedido_Compra_Pedidos_Gerados
 
     Private Sub _Controlador_Encomendas_Entrada_Processo_Envio_Email_Concluido() Handles _Controlador_Encomendas_Entrada.Processo_Envio_Email_Concluido
         Modulo_Animacoes.Ocultar_Tela(_Espera_Pedido_Compras, 300, 0, True, Nothing, False, Nothing)
+        ' A sending that stopped says why.
+        If Controlador_Encomendas_Entrada.Erro_Envio_Email IsNot Nothing Then
+            Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_em_Si, "Atenção", Controlador_Encomendas_Entrada.Erro_Envio_Email.Message, , , , , Tamanhos_Dialogo_Modal.Media, , Button_Imprimir_Enviar)
+        End If
     End Sub
 
     Public Sub New(Controlador_Encomendas As Classe_Movimento_Encomendas_Pedido_Compra)

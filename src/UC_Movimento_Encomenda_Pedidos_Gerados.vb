@@ -116,6 +116,10 @@ Partial Public Class UC_Movimento_Encomenda_Pedidos_Gerados
         ' the next send creates a new one.
         S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(_Espera_Pedido_Compras, , , , Sub() Me.MoveFocus(New TraversalRequest(FocusNavigationDirection.Next)))
         _Espera_Pedido_Compras = Nothing
+        ' A sending that stopped says why.
+        If Controlador_Encomendas_Entrada.Erro_Envio_Email IsNot Nothing Then
+            S9_Funcoes.Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_em_Si, "Atenção", Controlador_Encomendas_Entrada.Erro_Envio_Email.Message, , , , , S9_Funcoes.Tamanhos_Dialogo_Modal.Media, , Button_Imprimir_Enviar)
+        End If
 
     End Sub
 

@@ -197,47 +197,57 @@ Public Class Classe_Movimento_Encomendas_Pedido_Compra
             Ordem_Configuracao_Email_Layout = Layout.Ordem
             Email_Enviado.Ordem_Configuracao_Email = Ordem_Configuracao_Email
             _Assunto = If(Layout.Assunto, "Pedido de compra")
-            Email_Enviado.Carrega_Mensagem_Email_Com_Imagem(Mensagem_Html(Layout.Texto_cabecalho, Layout.Texto_rodape))
+            _Cabecalho = Layout.Texto_cabecalho
+            _Rodape = Layout.Texto_rodape
+            ' The message shown before sending is the first order's; each supplier gets its own order's.
+            Email_Enviado.Carrega_Mensagem_Email_Com_Imagem(Mensagem_Html(Lista_Movimento_Encomenda.FirstOrDefault()))
         End Using
     End Sub
 
     Private _Assunto As String = "Pedido de compra"
+    Private _Cabecalho, _Rodape As String
 
-    ''' <summary>The message: the layout's header, the items of the order and the layout's footer.</summary>
-    Private Function Mensagem_Html(Cabecalho As String, Rodape As String) As String
+    ''' <summary>The message of one purchase order: the layout's header, the order's items and the layout's footer.</summary>
+    Public Function Mensagem_Html(Pedido As Classe_Movimento_Entrada_Tela_Entrada) As String
         Dim Texto As New Text.StringBuilder("<html><body>")
-        Texto.Append("<p>").Append(Net.WebUtility.HtmlEncode(If(Cabecalho, ""))).Append("</p><table>")
-        For Each Pedido In Lista_Movimento_Encomenda
+        Texto.Append("<p>").Append(Net.WebUtility.HtmlEncode(If(_Cabecalho, ""))).Append("</p><table>")
+        If Pedido IsNot Nothing Then
             For Each Item In Pedido.Controlador_Itens.Lista_Sem_Excluidos
                 Texto.Append("<tr><td>").Append(Net.WebUtility.HtmlEncode(If(Item.Linha_Banco_Dados.Codigo, ""))).Append("</td><td>").
                     Append(Net.WebUtility.HtmlEncode(If(Item.Linha_Banco_Dados.Nome, ""))).Append("</td><td>").Append(Item.Quantidade.ToString("0.###")).Append("</td></tr>")
             Next
-        Next
-        Texto.Append("</table><p>").Append(Net.WebUtility.HtmlEncode(If(Rodape, ""))).Append("</p></body></html>")
+        End If
+        Texto.Append("</table><p>").Append(Net.WebUtility.HtmlEncode(If(_Rodape, ""))).Append("</p></body></html>")
         Return Texto.ToString()
     End Function
 
+    ''' <summary>What stopped the last sending (Nothing when every message went); read when Processo_Envio_Email_Concluido is told.</summary>
+    Public Property Erro_Envio_Email As Exception
+
     ''' <summary>
-    ''' Sends the message to each purchase order's supplier (its first e-mail), off the screen's thread;
-    ''' Processo_Envio_Email_Concluido tells the screen when done.
+    ''' Sends each purchase order, in a message of its own, to its supplier (its first e-mail), off the screen's thread;
+    ''' Processo_Envio_Email_Concluido tells the screen when done, Erro_Envio_Email what stopped it.
     ''' </summary>
     Public Sub Enviar_Email()
         Dim Ordem_Config = Ordem_Configuracao_Email
-        Dim Destinos = Lista_Movimento_Encomenda.Select(Function(P) P.Controlador_Cli_For.Retorna_Um_Email).Where(Function(E) Not String.IsNullOrEmpty(E)).Distinct().ToList()
-        Dim Html = Email_Enviado.Mensagem_HTML
+        Dim Mensagens = Lista_Movimento_Encomenda.Select(Function(P) New With {.Destino = P.Controlador_Cli_For.Retorna_Um_Email, .Html = Mensagem_Html(P)}).
+            Where(Function(M) Not String.IsNullOrEmpty(M.Destino)).ToList()
+        Erro_Envio_Email = Nothing
         ' The end is told on the screen's thread (the screens close their wait indicator).
         Dim Tela = Threading.SynchronizationContext.Current
         Task.Run(Sub()
                      Try
                          Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
                              Dim Config = Contexto.Set(Of Configuracoes_Email)().AsNoTracking().First(Function(C) C.Ordem = Ordem_Config)
-                             For Each Destino In Destinos
-                                 Using Cliente = Classe_Configuracoes_Email.Cliente_Smtp(Config), Mensagem = Classe_Configuracoes_Email.Nova_Mensagem(Config, Destino, _Assunto, Html)
+                             For Each Envio In Mensagens
+                                 Using Cliente = Classe_Configuracoes_Email.Cliente_Smtp(Config), Mensagem = Classe_Configuracoes_Email.Nova_Mensagem(Config, Envio.Destino, _Assunto, Envio.Html)
                                      Mensagem.IsBodyHtml = True
                                      Cliente.Send(Mensagem)
                                  End Using
                              Next
                          End Using
+                     Catch ex As Exception
+                         Erro_Envio_Email = ex
                      Finally
                          If Tela Is Nothing Then
                              RaiseEvent Processo_Envio_Email_Concluido()
