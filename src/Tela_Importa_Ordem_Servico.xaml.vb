@@ -187,6 +187,17 @@ Partial Public Class ServiceOrderImportScreen
     End Sub
 
     Private Async Sub DataGrid_Resultados_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles DataGrid_Resultados.SelectionChanged
+        ' The order picked in the list is read: the import and the copy hand on the controller's order.
+        Dim Selecionada = TryCast(DataGrid_Resultados.SelectedItem, View_Movimento_Pesquisa)
+        If Selecionada Is Nothing Then Exit Sub
+        Try
+            Controlador_OS.Acha1(Selecionada.Ordem_Movimento)
+        Catch ex As Excecoes.Movimento.Movimento_Checkout_Exception
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Exibir_Botao_Sim:=False, Tipo_Dialogo:=Tamanhos_Dialogo_Modal.Media)
+            Controlador_OS.Nova_Linha()
+            Exit Sub
+        End Try
+
         If _Controlador_OS.Controlador_Movimento_Ordem_Servico.Linha IsNot Nothing Then
             Dim Linha_Detalhe_Banco_de_Dados As Movimento_Ordem_Servico_Detalhe
 

@@ -1242,8 +1242,8 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     End Sub
 
     ''' <summary>
-    ''' An order whose items were already imported is refused. The check and the import run on
-    ''' worker threads; the items that failed are then listed.
+    ''' An order whose items were already imported is refused. The check runs on a worker thread,
+    ''' the import on the screen's; the items that failed are then listed.
     ''' </summary>
     Private Async Sub Importar_Ordem_Servico(Tela_OS As ServiceOrderImportScreen, Args As Copiar_Detalhes_OS_EventArgs)
         Dim Ordem_OS = Args.OS_Selecionada.Ordem
@@ -1257,8 +1257,8 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
             Exit Sub
         End If
 
-        Dim Erros As Dictionary(Of Movimento_Item, Exception) = Nothing
-        Await Task.Run(Sub() Erros = Controlador_Movimento_Tela_Saida.Importar_Itens_Ordem_Servico(Tela_OS.Controlador_OS))
+        ' The items go into the sale's list on the screen's thread: the list is bound to the screen.
+        Dim Erros As Dictionary(Of Movimento_Item, Exception) = Controlador_Movimento_Tela_Saida.Importar_Itens_Ordem_Servico(Tela_OS.Controlador_OS)
         Grava_Log_V2(Acao_INTERMEDIARIO.Outras_Funcionalidades, "Importou Ordem de Serviço Número: " & Args.OS_Selecionada.Numero, False, True)
         If Erros IsNot Nothing AndAlso Erros.Count > 0 Then
             UC_Movimento_Erro_Item_Nao_Importado.Exibir(Erros, Tela_Raiz, Tela_Em_Si, "Itens não importados", Retorna_Objeto_Foco_Aba_Atual())

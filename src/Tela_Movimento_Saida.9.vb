@@ -303,11 +303,11 @@ Partial Public Class Tela_Movimento_Saida
             Importacao.Owner = Me
             Importacao.ValidationMessage = ""
 
-            ' The duplicate check and the import both run on worker threads. After each Await, the
-            ' WPF context brings execution back to the UI thread, which ShowOrdemServicoResult
-            ' needs for its dialogs.
+            ' The duplicate check runs on a worker thread. After the Await, the WPF context brings
+            ' execution back to the UI thread, where the import adds the items to the list the screen
+            ' is bound to and ShowOrdemServicoResult shows its dialogs.
             If Not Await Task.Run(New Func(Of Boolean)(AddressOf Importacao.HasImportedOrdemServico)) Then
-                Await Task.Run(New Action(AddressOf Importacao.ImportOrdemServico))
+                Importacao.ImportOrdemServico()
             Else
                 ' A repeated import is skipped, and the message below is shown instead.
                 Importacao.ValidationMessage = "Os itens dessa ordem de serviço já foram importados."
