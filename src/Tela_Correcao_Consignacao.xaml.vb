@@ -91,6 +91,8 @@ Partial Public Class CorrecaoConsignacaoScreen
         Catch ex As Exception
             item.Remover()
             item.Cancelado = True
+            ' What stopped it is told, as the screen's other messages are.
+            Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Correção de Consignações", ex.Message, Me.Busca_Codigo_Cliente)
         End Try
     End Sub
 
@@ -103,6 +105,8 @@ Partial Public Class CorrecaoConsignacaoScreen
         Catch ex As Exception
             item.Remover()
             item.Cancelado = True
+            ' What stopped it is told, as the screen's other messages are.
+            Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Correção de Consignações", ex.Message, Me.Busca_Codigo_Cliente)
         End Try
     End Sub
 
