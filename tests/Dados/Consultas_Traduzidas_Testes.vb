@@ -92,4 +92,26 @@ Public Class Consultas_Traduzidas_Testes
         Assert.Contains("[Importa_XML] = 1", Telas(1))
     End Sub
 
+    <Fact>
+    Public Sub Buscas_Dos_Cadastros_Financeiros_Da_Informacao_Do_Produto_E_Do_Preco_Completo_Traduzem()
+        Dim Cadastros = Comandos(Sub()
+                                     For Each Cadastro As IClasse_Dados_Busca_Simples In New Object() {New Classe_Caixas, New Classe_Administradora_Cartoes, New Classe_Centro_Custo,
+                                         New Classe_Contas_Bancarias, New Classe_Plano_Contas1, New Classe_Plano_Contas2, New Classe_Plano_Contas3}
+                                         Cadastro.Pesquisar("1")
+                                     Next
+                                 End Sub)
+        Dim Informacao = Comandos(Sub() Assert.Empty(New Classe_Info_Prod(5, 1, 2, 0).Compras))
+        Dim Preco = Comandos(Sub()
+                                 Dim Calculo As New Classe_Calculo_Preco_Venda_Completo
+                                 Calculo.Controlador_Filtro.Ordem_Tabela_Preco_Original = 1
+                                 Calculo.Pesquisa_Produtos()
+                             End Sub)
+
+        ' The seven registers' searches (menu lines 85, 86, 88, 89, 91, 99, 102), by code.
+        Assert.Equal(7, Cadastros.Where(Function(C) C.Contains("].[Codigo] ASC")).Count())
+        Assert.Contains(Informacao, Function(C) C.Contains("[dbo].[Cli_For]"))
+        ' The last entry date of each product.
+        Assert.Contains(Preco, Function(C) C.Contains("MAX("))
+    End Sub
+
 End Class

@@ -20,7 +20,7 @@ Public Class Info_Prod_Testes
                           New Movimento With {.Ordem = 4, .Entrada_Saida = Saida, .Sequencia = 40, .Ordem_Cli_For = 8, .Data = #2024-03-04#}}
         Dim Pesquisas = Movimentos.Select(Function(M) New View_Movimento_Pesquisa With {.Ordem_Movimento = M.Ordem, .Ordem_Operacao = If(M.Ordem = 4, 2, 1)})
         Dim Operacoes = {New Operacoes With {.Ordem = 1, .Tipo = Emprestimo}, New Operacoes With {.Ordem = 2, .Tipo = "X"}}
-        Dim Pessoas = {New Cli_For_Movimento With {.Ordem = 7, .Codigo = "F1", .Nome = "Fornecedor"}, New Cli_For_Movimento With {.Ordem = 8, .Codigo = "C1", .Nome = "Cliente"}}
+        Dim Pessoas = {New Cli_For With {.Ordem = 7, .Codigo = "F1", .Nome = "Fornecedor"}, New Cli_For With {.Ordem = 8, .Codigo = "C1", .Nome = "Cliente"}}
         Dim Item = Function(Movimento As Integer, Cor As Integer, Saldo As Decimal, Excluida As Boolean) New View_Movimento_Prod_Serv With {
             .Ordem_Movimento = Movimento, .Ordem_Prod_Serv = 5, .Ordem_Tamanho = 1, .Ordem_Cor = Cor, .Quantidade = 3D, .Saldo = Saldo, .Linha_Excluida = Excluida}
         Dim Itens = {Item(1, 2, 0D, False), Item(2, 2, 2D, False), Item(3, 2, 0D, False), Item(4, 2, 3D, False), Item(2, 4, 2D, False), Item(1, 2, 0D, True)}

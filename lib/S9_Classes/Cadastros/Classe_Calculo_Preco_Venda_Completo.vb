@@ -112,8 +112,7 @@ Public Class Classe_Calculo_Preco_Venda_Completo
             Dim Ultimas_Entradas = (From I In Contexto.Set(Of View_Movimento_Prod_Serv)() Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
                                     Where M.Entrada_Saida = Entrada AndAlso M.Ordem_Filial = Ordem_Filial AndAlso Not I.Linha_Excluida AndAlso
                                           Ordens.Contains(I.Ordem_Prod_Serv.Value) AndAlso Not Ordens_Nota.Contains(M.Ordem)
-                                    Select Ordem = I.Ordem_Prod_Serv.Value, M.Data).GroupBy(Function(X) X.Ordem).
-                                    Select(Function(G) New With {.Ordem = G.Key, .Ultima = G.Max(Function(X) X.Data)}).ToList()
+                                    Group By Ordem = I.Ordem_Prod_Serv.Value Into Ultima = Max(M.Data)).ToList()
             Dim Fabricantes = Contexto.Set(Of Fabricantes)().AsNoTracking().ToDictionary(Function(F) F.Ordem, Function(F) F.Nome)
             Dim Nomes_Grupos = Contexto.Set(Of Grupos)().AsNoTracking().ToDictionary(Function(G) G.Ordem, Function(G) G.Nome)
             Dim Nomes_Familias = Contexto.Set(Of Familias)().AsNoTracking().ToDictionary(Function(F) F.Ordem, Function(F) F.Nome)

@@ -16,7 +16,7 @@ Public Class Classe_Info_Prod
         Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Linhas = Ler_Linhas(Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking(), Contexto.Set(Of Movimento)().AsNoTracking(),
                                     Contexto.Set(Of View_Movimento_Pesquisa)().AsNoTracking(), Contexto.Set(Of Operacoes)().AsNoTracking(),
-                                    Contexto.Set(Of Cli_For_Movimento)().AsNoTracking(), Ordem_Prod_Serv, Ordem_Tamanho, Ordem_Cor, CInt(Ordem_Edicao))
+                                    Contexto.Set(Of Cli_For)().AsNoTracking(), Ordem_Prod_Serv, Ordem_Tamanho, Ordem_Cor, CInt(Ordem_Edicao))
             Compras = Linhas.Item1
             Emprestados = Linhas.Item2
         End Using
@@ -28,7 +28,7 @@ Public Class Classe_Info_Prod
     ''' </summary>
     Public Shared Function Ler_Linhas(Itens As IQueryable(Of View_Movimento_Prod_Serv), Movimentos As IQueryable(Of Movimento),
                                       Pesquisas As IQueryable(Of View_Movimento_Pesquisa), Operacoes As IQueryable(Of Operacoes),
-                                      Pessoas As IQueryable(Of Cli_For_Movimento), Ordem_Prod_Serv As Integer, Ordem_Tamanho As Integer,
+                                      Pessoas As IQueryable(Of Cli_For), Ordem_Prod_Serv As Integer, Ordem_Tamanho As Integer,
                                       Ordem_Cor As Integer, Ordem_Edicao As Integer) As Tuple(Of List(Of Linha_Info_Prod), List(Of Linha_Info_Prod))
         Dim Entrada = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada))
         Dim Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Saida))

@@ -148,7 +148,7 @@ Public MustInherit Class Classe_Financeiro_Cadastro_Base(Of T As {Class, New})
             End If
             Consulta = Consulta.Where(Expression.Lambda(Of Func(Of T, Boolean))(Condicao, P))
         End If
-        Return Queryable.OrderBy(Consulta, Expression.Lambda(Of Func(Of T, Object))(Expression.Convert(Codigo, GetType(Object)), P))
+        Return Consulta.Provider.CreateQuery(Of T)(Expression.Call(GetType(Queryable), "OrderBy", {GetType(T), Codigo.Type}, Consulta.Expression, Expression.Quote(Expression.Lambda(Codigo, P))))
     End Function
 
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
