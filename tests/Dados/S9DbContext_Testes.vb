@@ -32,6 +32,16 @@ Public Class S9DbContext_Testes
     End Sub
 
     <Fact>
+    Public Sub Quantidades_Guardam_Tres_Casas_E_Precos_Unitarios_Quatro()
+        Dim Script = Sem_Servidor.Esquema
+
+        ' A composition of 0.125 and an item of 1.375 kg at 3.4567 the unit keep what was typed.
+        Assert.Matches("create table \[dbo\]\.\[Prod_Serv_Composicao\] \([^;]*\[Quantidade\] \[decimal\]\(18, 3\)", Script)
+        Assert.Matches("create table \[dbo\]\.\[View_Movimento_Prod_Serv\] \([^;]*\[Preco_Unitario\] \[decimal\]\(18, 4\)[^;]*\[Quantidade\] \[decimal\]\(18, 3\)", Script)
+        Assert.Matches("create table \[dbo\]\.\[View_Movimento_Prod_Serv\] \([^;]*\[Preco_Total\] \[decimal\]\(18, 2\)", Script)
+    End Sub
+
+    <Fact>
     Public Sub Conectar_Sem_Conexao_Configurada_Recusa()
         Assert.Throws(Of ArgumentException)(Function() S9DbContext.Conectar("", ""))
     End Sub
