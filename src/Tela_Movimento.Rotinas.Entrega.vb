@@ -35,7 +35,7 @@ Partial Public MustInherit Class MovementScreenBase
             Tela_Em_Si_ = Tela_Atalho.Tela_Em_Si
         End If
 
-        Dim View_Movimento = Controlador_Movimento.Controlador_Cli_For.View_Movimento
+        Dim View_Movimento = Controlador_Movimento.Controlador_Cli_For.Linha
 
         Dim Tela_de_Despacho As New Tela_Folha_Despacho(View_Movimento)
 

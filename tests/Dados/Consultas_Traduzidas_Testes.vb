@@ -11,8 +11,13 @@ Public Class Consultas_Traduzidas_Testes
 
     ''' <summary>Runs Acao as the employee 2 of the branch 3 on the server "sem_servidor"; gives the SQL it sent.</summary>
     Friend Shared Function Comandos(Acao As Action) As List(Of String)
+        Return Servidor(Acao).Comandos
+    End Function
+
+    ''' <summary>Runs Acao (its saves in a TransactionScope) as Comandos does; gives the server with what it was sent.</summary>
+    Friend Shared Function Servidor(Acao As Action) As Sem_Servidor
         Dim Conexao = Ambiente.Banco_Dados.Conexao_Shop9, Filial = Ambiente.Filial_Atual.Instancia, Usuario = Ambiente.Usuario_Atual.Instancia
-        Using Servidor As New Sem_Servidor
+        Using Servidor_Usado As New Sem_Servidor, Escopo As New System.Transactions.TransactionScope
             Try
                 Ambiente.Banco_Dados.Conexao_Shop9 = Sem_Servidor.Conexao
                 Ambiente.Filial_Atual.Instancia = New Filiais With {.Ordem = 3}
@@ -23,7 +28,7 @@ Public Class Consultas_Traduzidas_Testes
                 Ambiente.Filial_Atual.Instancia = Filial
                 Ambiente.Usuario_Atual.Instancia = Usuario
             End Try
-            Return Servidor.Comandos
+            Return Servidor_Usado
         End Using
     End Function
 

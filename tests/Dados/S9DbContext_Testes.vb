@@ -1,5 +1,6 @@
 Imports System.Data.Entity.Core.Metadata.Edm
 Imports System.Data.Entity.Infrastructure
+Imports System.Text.RegularExpressions
 Imports S9_Classe_Dados
 Imports Xunit
 
@@ -29,6 +30,28 @@ Public Class S9DbContext_Testes
         Assert.Matches("(?i)create table \[dbo\]\.\[View_Movimento_Pesquisa\] \(\s*\[Ordem\] \[int\] not null,", Script)
         ' Releasing a price table to every employee writes the table's Ordem once per employee.
         Assert.Matches("create table \[dbo\]\.\[View_Funcionarios_Tab_Bloqueadas_Tabelas_Preco\] \(\s+\[Ordem\] \[int\] not null,[^;]*primary key \(\[Ordem\], \[Ordem_Funcionario\]\)", Script)
+    End Sub
+
+    <Fact>
+    Public Sub Visoes_Criadas_Tem_As_Colunas_Da_Entidade_Tiradas_Das_Tabelas_Do_Esquema()
+        Dim Tabelas = Regex.Matches(Sem_Servidor.Esquema, "create table \[dbo\]\.\[(\w+)\] \(([^;]*)\);").Cast(Of Match)().
+            ToDictionary(Function(T) T.Groups(1).Value, Function(T) Regex.Matches(T.Groups(2).Value, "\[(\w+)\] \[").Cast(Of Match)().Select(Function(C) C.Groups(1).Value).ToList())
+        Dim Nomes = S9DbContext.Visoes.Select(Function(V) V.Split(" "c)(2)).ToList()
+
+        ' The readers of the accounts, bank entries, employee operations, lots, serial numbers ... read these.
+        Assert.Contains("View_Financeiro_Contas_Busca", Nomes)
+        Assert.Contains("View_Prod_Serv_Lotes", Nomes)
+        For Each Visao In S9DbContext.Visoes
+            Dim Selecao = Regex.Match(Visao, "^CREATE VIEW \w+ AS SELECT (.*?) FROM ").Groups(1).Value
+            Dim Colunas = Regex.Split(Selecao, ", (?![^(]*\))").Select(Function(C) Regex.Match(C, "\w+$").Value)
+            Assert.Equal(Tabelas(Visao.Split(" "c)(2)).OrderBy(Function(C) C), Colunas.OrderBy(Function(C) C))
+            ' Each alias stands for a table of the schema (no other view), each column named is one of its table.
+            Dim Apelidos = Regex.Matches(Visao, "(?:FROM|JOIN) (\w+) (\w+)").Cast(Of Match)().ToDictionary(Function(A) A.Groups(2).Value, Function(A) A.Groups(1).Value)
+            Assert.DoesNotContain(Apelidos.Values, Function(T) Nomes.Contains(T))
+            For Each Coluna As Match In Regex.Matches(Visao, "\b(\w+)\.(\w+)")
+                Assert.Contains(Coluna.Groups(2).Value, Tabelas(Apelidos(Coluna.Groups(1).Value)))
+            Next
+        Next
     End Sub
 
     <Fact>

@@ -1,12 +1,14 @@
 Imports System.Data.Common
 Imports System.Data.Entity.Infrastructure
 Imports System.Data.Entity.Infrastructure.Interception
+Imports System.Text.RegularExpressions
 Imports S9_Classe_Dados
 
 ''' <summary>
 ''' Runs the program's own data access with no server: while it is in use, a connection to the server "sem_servidor"
 ''' (Conexao) is taken as open and its database as existing; every query Entity Framework sends on it is kept in
-''' Comandos, as SQL Server would get it, and answered with no rows.
+''' Comandos, as SQL Server would get it (its values in Valores: an insert's by column, with the new key as Ordem), and
+''' answered with no rows. A save runs inside a TransactionScope: a row inserted gets a new key, the others are taken as written.
 ''' </summary>
 Public Class Sem_Servidor
     Implements IDbConnectionInterceptor, IDbCommandInterceptor, IDisposable
@@ -29,6 +31,8 @@ Public Class Sem_Servidor
         End Function)
 
     Public ReadOnly Property Comandos As New List(Of String)
+    Public ReadOnly Property Valores As New List(Of Dictionary(Of String, Object))
+    Private _Ultima_Chave As Integer
 
     Public Sub New()
         Versao_Fixa.Registrar()
@@ -45,14 +49,33 @@ Public Class Sem_Servidor
 
     Public Sub ReaderExecuting(command As DbCommand, interceptionContext As DbCommandInterceptionContext(Of DbDataReader)) Implements IDbCommandInterceptor.ReaderExecuting
         If Not E_Sem_Servidor(command.Connection) Then Exit Sub
-        Comandos.Add(command.CommandText)
+        Guardar(command)
         interceptionContext.Result = Resposta(command.CommandText)
     End Sub
 
-    ''' <summary>No rows; an aggregate (Sum, Any ...) reads its one row: nothing summed (NULL), nothing found (False).</summary>
-    Private Shared Function Resposta(Sql As String) As DbDataReader
+    Private Sub Guardar(Comando As DbCommand)
+        Comandos.Add(Comando.CommandText)
+        Dim Parametros = Comando.Parameters.Cast(Of DbParameter)().ToDictionary(Function(P) "@" & P.ParameterName.TrimStart("@"c), Function(P) P.Value)
+        Dim Insercao = Regex.Match(Comando.CommandText, "^INSERT \[dbo\]\.\[\w+\]\((.*?)\)\s*VALUES \((.*?)\)", RegexOptions.Singleline)
+        If Not Insercao.Success Then
+            Valores.Add(Parametros)
+            Exit Sub
+        End If
+        ' An insert's values by the columns they go to.
+        Dim Colunas = Regex.Matches(Insercao.Groups(1).Value, "\[(\w+)\]").Cast(Of Match)().Select(Function(C) C.Groups(1).Value).ToList()
+        Dim Dados = Insercao.Groups(2).Value.Split(","c).Select(Function(D) D.Trim()).ToList()
+        Valores.Add(Colunas.Select(Function(C, I) New With {C, .Valor = If(Parametros.ContainsKey(Dados(I)), Parametros(Dados(I)), Nothing)}).ToDictionary(Function(C) C.C, Function(C) C.Valor))
+    End Sub
+
+    ''' <summary>No rows; an aggregate (Sum, Any ...) reads its one row: nothing summed (NULL), nothing found (False); an insert its new key.</summary>
+    Private Function Resposta(Sql As String) As DbDataReader
         Dim Tabela As New DataTable
-        If Sql.StartsWith("SELECT " & vbCrLf & "    CASE WHEN ( EXISTS") Then
+        If Sql.StartsWith("INSERT") Then
+            Tabela.Columns.Add("Ordem", GetType(Integer))
+            _Ultima_Chave += 1
+            Tabela.Rows.Add(_Ultima_Chave)
+            Valores.Last()("Ordem") = _Ultima_Chave
+        ElseIf Sql.StartsWith("SELECT " & vbCrLf & "    CASE WHEN ( EXISTS") Then
             Tabela.Columns.Add("C1", GetType(Boolean))
             Tabela.Rows.Add(False)
         ElseIf Sql.StartsWith("SELECT " & vbCrLf & "    [GroupBy1].[A1] AS [C1]") Then
@@ -75,14 +98,24 @@ Public Class Sem_Servidor
         If E_Sem_Servidor(connection) Then interceptionContext.Result = ConnectionState.Open
     End Sub
 
+    ''' <summary>An update, a delete or an insert of a given key, taken as done.</summary>
+    Public Sub NonQueryExecuting(command As DbCommand, interceptionContext As DbCommandInterceptionContext(Of Integer)) Implements IDbCommandInterceptor.NonQueryExecuting
+        If Not E_Sem_Servidor(command.Connection) Then Exit Sub
+        Guardar(command)
+        interceptionContext.Result = 1
+    End Sub
+
+    ''' <summary>The save's TransactionScope: the connection is taken as enlisted in it.</summary>
+    Public Sub EnlistingTransaction(connection As DbConnection, interceptionContext As EnlistTransactionInterceptionContext) Implements IDbConnectionInterceptor.EnlistingTransaction
+        If E_Sem_Servidor(connection) Then interceptionContext.SuppressExecution()
+    End Sub
+
 #Region "Left as they are"
     Public Sub BeginningTransaction(connection As DbConnection, interceptionContext As BeginTransactionInterceptionContext) Implements IDbConnectionInterceptor.BeginningTransaction
     End Sub
     Public Sub ServerVersionGetting(connection As DbConnection, interceptionContext As DbConnectionInterceptionContext(Of String)) Implements IDbConnectionInterceptor.ServerVersionGetting
     End Sub
     Public Sub Closing(connection As DbConnection, interceptionContext As DbConnectionInterceptionContext) Implements IDbConnectionInterceptor.Closing
-    End Sub
-    Public Sub NonQueryExecuting(command As DbCommand, interceptionContext As DbCommandInterceptionContext(Of Integer)) Implements IDbCommandInterceptor.NonQueryExecuting
     End Sub
     Public Sub ReaderExecuted(command As DbCommand, interceptionContext As DbCommandInterceptionContext(Of DbDataReader)) Implements IDbCommandInterceptor.ReaderExecuted
     End Sub
@@ -117,8 +150,6 @@ Public Class Sem_Servidor
     Public Sub Disposing(connection As DbConnection, interceptionContext As DbConnectionInterceptionContext) Implements IDbConnectionInterceptor.Disposing
     End Sub
     Public Sub Disposed(connection As DbConnection, interceptionContext As DbConnectionInterceptionContext) Implements IDbConnectionInterceptor.Disposed
-    End Sub
-    Public Sub EnlistingTransaction(connection As DbConnection, interceptionContext As EnlistTransactionInterceptionContext) Implements IDbConnectionInterceptor.EnlistingTransaction
     End Sub
     Public Sub EnlistedTransaction(connection As DbConnection, interceptionContext As EnlistTransactionInterceptionContext) Implements IDbConnectionInterceptor.EnlistedTransaction
     End Sub

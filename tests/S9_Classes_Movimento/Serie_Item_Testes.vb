@@ -32,4 +32,45 @@ Public Class Serie_Item_Testes
         Assert.Null(Series.Linha.Serie)
     End Sub
 
+    ''' <summary>
+    ''' A lot and a serial number typed on a purchase are registered for the product (Prod_Serv_Lote, Prod_Serv_Serie, the
+    ''' serial number available) and the item's rows keep their keys, the item's and the movement's: the lot and serial
+    ''' searches (View_Prod_Serv_Lotes, View_Prod_Serv_Series), the stock and the reports join on them.
+    ''' </summary>
+    <Fact>
+    Public Sub Lote_E_Serie_Digitados_Na_Compra_Sao_Cadastrados_E_Ligados_Ao_Item()
+        Dim Erro As Exception = New Exception("Não gravou.")
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Compra As New Classe_Movimento_Entrada_Tela_Entrada
+                AddHandler Compra.Gravacao_Concluida, Sub(E) Erro = E
+                Compra.Nova_Linha()
+                Dim Item = Compra.Controlador_Itens.Instanciar_Linha()
+                Item.Linha_Banco_Dados.Ordem_Prod_Serv = 5
+                Item.Quantidade = 2D
+                Dim Lotes As New Classe_Movimento_Item_Lote(Item)
+                Lotes.Nova_Linha()
+                Lotes.Linha.Lote = "L1"
+                Lotes.Linha.Quantidade_Itens = 2D
+                Lotes.Gravar_Linha()
+                Dim Series As New Classe_Movimento_Item_Serie(Item)
+                Series.Linha.Serie = "S1"
+                Series.Gravar_Linha()
+                Compra.Controlador_Itens.Lista_Adiciona_Linha(Item)
+                Compra.Gravar_Linha()
+            End Sub)
+        Dim Inserida = Function(Tabela As String) Servidor.Valores(Servidor.Comandos.FindIndex(Function(C) C.StartsWith("INSERT [dbo].[" & Tabela & "](")))
+
+        Assert.Null(Erro)
+        Dim Movimento = Inserida("Movimento"), Linha_Item = Inserida("View_Movimento_Prod_Serv")
+        Dim Lote = Inserida("Prod_Serv_Lote"), Serie = Inserida("Prod_Serv_Serie")
+        Assert.Equal({"L1", "5"}, {Lote("Lote"), Lote("Ordem_Prod_Serv")}.Select(Function(V) CStr(V)))
+        Assert.Equal({"S1", "5", "True"}, {Serie("Serie"), Serie("Ordem_Prod_Serv"), Serie("Disponivel")}.Select(Function(V) CStr(V)))
+        For Each Par In {Tuple.Create(Inserida("View_Movimento_Prod_Serv_Lote"), "Ordem_Prod_Serv_Lote", Lote), Tuple.Create(Inserida("View_Movimento_Prod_Serv_Serie"), "Ordem_Prod_Serv_Serie", Serie)}
+            Assert.Equal(Par.Item3("Ordem"), Par.Item1(Par.Item2))
+            Assert.Equal(Linha_Item("Ordem"), Par.Item1("Ordem_Movimento_Prod_Serv"))
+            Assert.Equal(Movimento("Ordem"), Par.Item1("Ordem_Movimento"))
+        Next
+    End Sub
+
 End Class

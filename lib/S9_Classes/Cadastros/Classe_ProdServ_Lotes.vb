@@ -25,7 +25,8 @@ Public Class Classe_ProdServ_Lotes
     Public Overloads Sub Pesquisar(Texto As String, Ordem_Prod_Serv As Integer)
         _Texto = If(Texto, "").Trim()
         Me.Ordem_Prod_Serv = Ordem_Prod_Serv
-        MyBase.Pesquisar()
+        ' A lot has a row per branch, under the same key: read untracked, each row stays its own.
+        Executa_Pesquisa(Monta_Query_Pro(Contexto_Lista), 1, Sem_Rastreamento:=True)
     End Sub
 
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable

@@ -151,15 +151,4 @@ Public Class Classe_Cli_For_Movimento
         End Using
     End Function
 
-    ''' <summary>The movement's view of the person read (View_Cli_For_Movimento; Nothing when none is read).</summary>
-    Public ReadOnly Property View_Movimento As View_Cli_For_Movimento
-        Get
-            If Linha Is Nothing OrElse Linha.Ordem = 0 Then Return Nothing
-            Dim Ordem = Linha.Ordem
-            Using Contexto As New S9DbContext(S9DbContext.Conexao)
-                Return Contexto.Set(Of View_Cli_For_Movimento)().FirstOrDefault(Function(V) V.Ordem = Ordem)
-            End Using
-        End Get
-    End Property
-
 End Class

@@ -385,6 +385,7 @@ Public MustInherit Class Classe_Movimento_Item
     ''' </summary>
     Friend Sub Preparar_Gravacao(Contexto As S9DbContext, Ordem_Movimento As Integer)
         Dim Conjunto = Contexto.Set(Of View_Movimento_Prod_Serv)()
+        Registrar_Lotes_Series(Contexto, Ordem_Movimento)
         For Each Item In _Lista.ToList
             Dim Linha_Item = Item.Linha_Banco_Dados
             If Linha_Item.Linha_Excluida Then
@@ -399,6 +400,45 @@ Public MustInherit Class Classe_Movimento_Item
                     If Linha_Item.Ordem = 0 Then Conjunto.Add(Linha_Item) Else Conjunto.Attach(Linha_Item) : Contexto.Entry(Linha_Item).State = Entity.EntityState.Modified
                 End If
             End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The items' lots and serial numbers take the movement's key and the key of their lot or serial number (Prod_Serv_Lote,
+    ''' Prod_Serv_Serie: the product's one of the text typed); on an entry, one the product has not yet is registered first (a
+    ''' serial number as available), so the lot and serial searches, the stock and the reports find them.
+    ''' </summary>
+    Private Sub Registrar_Lotes_Series(Contexto As S9DbContext, Ordem_Movimento As Integer)
+        Dim Entrada = Controlador_Movimento IsNot Nothing AndAlso Controlador_Movimento.Linha IsNot Nothing AndAlso
+                      Controlador_Movimento.Linha.Entrada_Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada))
+        Dim Lotes As New Dictionary(Of View_Movimento_Prod_Serv_Lote, Prod_Serv_Lote)
+        Dim Series As New Dictionary(Of View_Movimento_Prod_Serv_Serie, Prod_Serv_Serie)
+        For Each Item In Lista_Sem_Excluidos.Select(Function(I) I.Linha_Banco_Dados)
+            Dim Produto = Item.Ordem_Prod_Serv
+            For Each Lote In Item.NView_Movimento_Prod_Serv_Lote.Where(Function(L) L.Ordem_Prod_Serv_Lote = 0)
+                Dim Texto = If(Lote.Lote, "").Trim()
+                Lotes(Lote) = If(Contexto.Set(Of Prod_Serv_Lote)().FirstOrDefault(Function(L) L.Ordem_Prod_Serv = Produto AndAlso L.Lote = Texto),
+                                 If(Entrada, Contexto.Set(Of Prod_Serv_Lote)().Add(New Prod_Serv_Lote With {.Ordem_Prod_Serv = Produto, .Lote = Texto, .Quantidade = Lote.Quantidade_Itens,
+                                                                                                       .Data_Fabricacao = Lote.Data_Fabricacao, .Data_Validade = Lote.Data_Validade}), Nothing))
+            Next
+            For Each Serie In Item.NView_Movimento_Prod_Serv_Serie.Where(Function(S) S.Ordem_Prod_Serv_Serie = 0)
+                Dim Texto = If(Serie.Serie, "").Trim()
+                Series(Serie) = If(Contexto.Set(Of Prod_Serv_Serie)().FirstOrDefault(Function(S) S.Ordem_Prod_Serv = Produto AndAlso S.Serie = Texto),
+                                   If(Entrada, Contexto.Set(Of Prod_Serv_Serie)().Add(New Prod_Serv_Serie With {.Ordem_Prod_Serv = Produto, .Serie = Texto, .Disponivel = True}), Nothing))
+            Next
+            For Each Lote In Item.NView_Movimento_Prod_Serv_Lote
+                Lote.Ordem_Movimento = Ordem_Movimento
+            Next
+            For Each Serie In Item.NView_Movimento_Prod_Serv_Serie
+                Serie.Ordem_Movimento = Ordem_Movimento
+            Next
+        Next
+        If Lotes.Values.Any(Function(L) L IsNot Nothing AndAlso L.Ordem = 0) OrElse Series.Values.Any(Function(S) S IsNot Nothing AndAlso S.Ordem = 0) Then Contexto.SaveChanges()
+        For Each Par In Lotes.Where(Function(P) P.Value IsNot Nothing)
+            Par.Key.Ordem_Prod_Serv_Lote = Par.Value.Ordem
+        Next
+        For Each Par In Series.Where(Function(P) P.Value IsNot Nothing)
+            Par.Key.Ordem_Prod_Serv_Serie = Par.Value.Ordem
         Next
     End Sub
 #End Region
