@@ -38,7 +38,7 @@ Partial Public Class TelaAcoplavelAuxiliar
             Using Cliente = Classe_Configuracoes_Email.Cliente_Smtp(Config), Mensagem = Classe_Configuracoes_Email.Nova_Mensagem(Config, Destino, Assunto, Texto)
                 If Not String.IsNullOrWhiteSpace(Nome_Remetente) Then Mensagem.From = New MailAddress(Mensagem.From.Address, Nome_Remetente.Trim())
                 Mensagem.Attachments.Add(New Attachment(New IO.MemoryStream(Conteudo), Arquivo.Nome, "application/pdf"))
-                Cliente.Send(Mensagem)
+                Classe_Configuracoes_Email.Enviar(Config, Cliente, Mensagem)
             End Using
         Next
     End Sub

@@ -34,7 +34,7 @@ Public Class UC_Enviar_Email(Of Tipo_Controlador As {S9_Classes.IEnvio_Email, Ja
                 ' A service order's e-mail takes the order's extract with it.
                 Dim Ordem_Servico = TryCast(CObj(Controlador), S9_Classes.Classe_Envio_Email_Ordens_Servico)
                 If Ordem_Servico IsNot Nothing Then Mensagem.Attachments.Add(New Net.Mail.Attachment(New IO.MemoryStream(Ordem_Servico.Extrato_Pdf()), "Extrato_OS.pdf", "application/pdf"))
-                Cliente.Send(Mensagem)
+                S9_Classes.Classe_Configuracoes_Email.Enviar(Config, Cliente, Mensagem)
             End Using
             S9_Funcoes.Dialogo.Exibir(_Container_Raiz, Tela_Em_Si, "Atenção", "E-mail enviado.", Nothing, Nothing, False, "", 1, Nothing, B_Voltar, Nothing, "", TextAlignment.Center, False, True, False)
         Catch ex As Exception

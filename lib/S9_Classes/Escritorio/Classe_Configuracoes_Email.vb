@@ -188,6 +188,21 @@ Public Class Classe_Configuracoes_Email
         Return Mensagem
     End Function
 
+    ''' <summary>
+    ''' Sends the e-mail through the settings' server and records it among the e-mails sent (View_Emails_Enviados): when,
+    ''' its subject, text and addressees, the employee who sent it and the settings used.
+    ''' </summary>
+    Public Shared Sub Enviar(Config As Configuracoes_Email, Cliente As SmtpClient, Mensagem As MailMessage)
+        Cliente.Send(Mensagem)
+        Dim Usuario = TryCast(Ambiente.Usuario_Atual.Instancia, Funcionarios)
+        Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+            Contexto.Set(Of View_Emails_Enviados)().Add(New View_Emails_Enviados With {
+                .Data = Date.Now, .Assunto = Mensagem.Subject, .Mensagem = Mensagem.Body, .Destinatarios = String.Join("; ", Mensagem.To.Select(Function(E) E.Address)),
+                .Nome_Enviador = Usuario?.Apelido, .Ordem_Funcionario = If(Usuario Is Nothing, 0, Usuario.Ordem), .Ordem_Configuracao_Email = Config.Ordem})
+            Contexto.SaveChanges()
+        End Using
+    End Sub
+
     ''' <summary>Every server settings registered, by name (for a sending screen's list).</summary>
     Public Shared Function Configuracoes_Por_Nome(Contexto As S9DbContext) As List(Of Configuracoes_Email)
         Return Contexto.Set(Of Configuracoes_Email)().AsNoTracking().OrderBy(Function(C) C.Configuracao).ToList()
@@ -211,7 +226,7 @@ Public Class Classe_Configuracoes_Email
             Using Cliente = Cliente_Smtp(Config), Mensagem = Nova_Mensagem(Config, Destino, Assunto, Texto)
                 Mensagem.IsBodyHtml = False
                 If Anexo IsNot Nothing Then Mensagem.Attachments.Add(New Attachment(New IO.MemoryStream(Anexo), Nome_Arquivo, Tipo_Conteudo))
-                Cliente.Send(Mensagem)
+                Enviar(Config, Cliente, Mensagem)
             End Using
         Next
     End Sub
@@ -225,7 +240,7 @@ Public Class Classe_Configuracoes_Email
         Try
             Validar(Linha)
             Using Cliente = Cliente_Smtp(Linha), Mensagem = Nova_Mensagem(Linha, Linha.Email.Trim(), "Teste de configuração de e-mail", Texto)
-                Cliente.Send(Mensagem)
+                Enviar(Linha, Cliente, Mensagem)
             End Using
         Catch ex As Exception
             Erro = If(TypeOf ex Is SmtpException AndAlso ex.InnerException IsNot Nothing,

@@ -150,7 +150,7 @@ Public Class Classe_Cobranca_Manutencao_Passo_Email
                            Dim Corpo = Texto(Layout, Contas)
                            For Each Destino In Destinos
                                Using Cliente = Classe_Configuracoes_Email.Cliente_Smtp(Config), Mensagem = Classe_Configuracoes_Email.Nova_Mensagem(Config, Destino, Assunto, Corpo)
-                                   Cliente.Send(Mensagem)
+                                   Classe_Configuracoes_Email.Enviar(Config, Cliente, Mensagem)
                                End Using
                            Next
                        End Sub)

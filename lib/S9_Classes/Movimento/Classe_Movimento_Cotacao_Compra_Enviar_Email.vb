@@ -64,7 +64,7 @@ Public Class Classe_Movimento_Cotacao_Compra_Enviar_Email
             Dim Corpo = Classe_Configuracoes_Email_Layout.Texto_Com_Layout(Layout, Texto_Produtos())
             For Each Destino In Fornecedor.Cli_For_Email.Split({";"c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(E) E.Trim()).Where(Function(E) E <> "")
                 Using Cliente = Classe_Configuracoes_Email.Cliente_Smtp(Config), Mensagem = Classe_Configuracoes_Email.Nova_Mensagem(Config, Destino, Assunto, Corpo)
-                    Cliente.Send(Mensagem)
+                    Classe_Configuracoes_Email.Enviar(Config, Cliente, Mensagem)
                 End Using
             Next
         End Using

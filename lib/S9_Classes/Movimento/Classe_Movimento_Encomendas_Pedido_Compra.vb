@@ -234,7 +234,7 @@ Public Class Classe_Movimento_Encomendas_Pedido_Compra
                              For Each Destino In Destinos
                                  Using Cliente = Classe_Configuracoes_Email.Cliente_Smtp(Config), Mensagem = Classe_Configuracoes_Email.Nova_Mensagem(Config, Destino, _Assunto, Html)
                                      Mensagem.IsBodyHtml = True
-                                     Cliente.Send(Mensagem)
+                                     Classe_Configuracoes_Email.Enviar(Config, Cliente, Mensagem)
                                  End Using
                              Next
                          End Using
