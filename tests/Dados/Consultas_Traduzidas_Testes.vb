@@ -14,10 +14,10 @@ Public Class Consultas_Traduzidas_Testes
         Return Servidor(Acao).Comandos
     End Function
 
-    ''' <summary>Runs Acao (its saves in a TransactionScope) as Comandos does; gives the server with what it was sent.</summary>
+    ''' <summary>Runs Acao as Comandos does; gives the server with what it was sent.</summary>
     Friend Shared Function Servidor(Acao As Action) As Sem_Servidor
         Dim Conexao = Ambiente.Banco_Dados.Conexao_Shop9, Filial = Ambiente.Filial_Atual.Instancia, Usuario = Ambiente.Usuario_Atual.Instancia
-        Using Servidor_Usado As New Sem_Servidor, Escopo As New System.Transactions.TransactionScope
+        Using Servidor_Usado As New Sem_Servidor
             Try
                 Ambiente.Banco_Dados.Conexao_Shop9 = Sem_Servidor.Conexao
                 Ambiente.Filial_Atual.Instancia = New Filiais With {.Ordem = 3}

@@ -1,6 +1,7 @@
 Imports System.Data.Common
 Imports System.Data.Entity.Infrastructure
 Imports System.Data.Entity.Infrastructure.Interception
+Imports System.Runtime.Serialization
 Imports System.Text.RegularExpressions
 Imports S9_Classe_Dados
 
@@ -8,10 +9,10 @@ Imports S9_Classe_Dados
 ''' Runs the program's own data access with no server: while it is in use, a connection to the server "sem_servidor"
 ''' (Conexao) is taken as open and its database as existing; every query Entity Framework sends on it is kept in
 ''' Comandos, as SQL Server would get it (its values in Valores: an insert's by column, with the new key as Ordem), and
-''' answered with no rows. A save runs inside a TransactionScope: a row inserted gets a new key, the others are taken as written.
+''' answered with no rows; a save's row inserted gets a new key, the others are taken as written.
 ''' </summary>
 Public Class Sem_Servidor
-    Implements IDbConnectionInterceptor, IDbCommandInterceptor, IDisposable
+    Implements IDbConnectionInterceptor, IDbCommandInterceptor, IDbTransactionInterceptor, IDisposable
 
     Public Const Conexao As String = "Data Source=sem_servidor;Initial Catalog=teste"
 
@@ -105,13 +106,51 @@ Public Class Sem_Servidor
         interceptionContext.Result = 1
     End Sub
 
-    ''' <summary>The save's TransactionScope: the connection is taken as enlisted in it.</summary>
-    Public Sub EnlistingTransaction(connection As DbConnection, interceptionContext As EnlistTransactionInterceptionContext) Implements IDbConnectionInterceptor.EnlistingTransaction
-        If E_Sem_Servidor(connection) Then interceptionContext.SuppressExecution()
+    ''' <summary>A save's transaction, which the server never sees: SqlClient's own, open, with its end taken as done.</summary>
+    Public Sub BeginningTransaction(connection As DbConnection, interceptionContext As BeginTransactionInterceptionContext) Implements IDbConnectionInterceptor.BeginningTransaction
+        If Not E_Sem_Servidor(connection) Then Exit Sub
+        Dim Campos = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim Tipo = GetType(SqlClient.SqlTransaction), Transacao = FormatterServices.GetUninitializedObject(Tipo)
+        Dim Campo_Interna = Tipo.GetField("_internalTransaction", Campos), Interna = FormatterServices.GetUninitializedObject(Campo_Interna.FieldType)
+        Dim Estado = Campo_Interna.FieldType.GetField("_transactionState", Campos)
+        Estado.SetValue(Interna, [Enum].ToObject(Estado.FieldType, 1))
+        Campo_Interna.SetValue(Transacao, Interna)
+        Tipo.GetField("_connection", Campos).SetValue(Transacao, connection)
+        interceptionContext.Result = DirectCast(Transacao, DbTransaction)
+    End Sub
+
+    Private Shared Sub Terminar(transaction As DbTransaction, interceptionContext As DbTransactionInterceptionContext)
+        If E_Sem_Servidor(transaction.Connection) Then interceptionContext.SuppressExecution()
+    End Sub
+
+    Public Sub Committing(transaction As DbTransaction, interceptionContext As DbTransactionInterceptionContext) Implements IDbTransactionInterceptor.Committing
+        Terminar(transaction, interceptionContext)
+    End Sub
+
+    Public Sub RollingBack(transaction As DbTransaction, interceptionContext As DbTransactionInterceptionContext) Implements IDbTransactionInterceptor.RollingBack
+        Terminar(transaction, interceptionContext)
+    End Sub
+
+    Public Sub Disposing(transaction As DbTransaction, interceptionContext As DbTransactionInterceptionContext) Implements IDbTransactionInterceptor.Disposing
+        Terminar(transaction, interceptionContext)
     End Sub
 
 #Region "Left as they are"
-    Public Sub BeginningTransaction(connection As DbConnection, interceptionContext As BeginTransactionInterceptionContext) Implements IDbConnectionInterceptor.BeginningTransaction
+    Public Sub Committed(transaction As DbTransaction, interceptionContext As DbTransactionInterceptionContext) Implements IDbTransactionInterceptor.Committed
+    End Sub
+    Public Sub RolledBack(transaction As DbTransaction, interceptionContext As DbTransactionInterceptionContext) Implements IDbTransactionInterceptor.RolledBack
+    End Sub
+    Public Sub Disposed(transaction As DbTransaction, interceptionContext As DbTransactionInterceptionContext) Implements IDbTransactionInterceptor.Disposed
+    End Sub
+    Public Sub ConnectionGetting(transaction As DbTransaction, interceptionContext As DbTransactionInterceptionContext(Of DbConnection)) Implements IDbTransactionInterceptor.ConnectionGetting
+    End Sub
+    Public Sub ConnectionGot(transaction As DbTransaction, interceptionContext As DbTransactionInterceptionContext(Of DbConnection)) Implements IDbTransactionInterceptor.ConnectionGot
+    End Sub
+    Public Sub IsolationLevelGetting(transaction As DbTransaction, interceptionContext As DbTransactionInterceptionContext(Of IsolationLevel)) Implements IDbTransactionInterceptor.IsolationLevelGetting
+    End Sub
+    Public Sub IsolationLevelGot(transaction As DbTransaction, interceptionContext As DbTransactionInterceptionContext(Of IsolationLevel)) Implements IDbTransactionInterceptor.IsolationLevelGot
+    End Sub
+    Public Sub EnlistingTransaction(connection As DbConnection, interceptionContext As EnlistTransactionInterceptionContext) Implements IDbConnectionInterceptor.EnlistingTransaction
     End Sub
     Public Sub ServerVersionGetting(connection As DbConnection, interceptionContext As DbConnectionInterceptionContext(Of String)) Implements IDbConnectionInterceptor.ServerVersionGetting
     End Sub

@@ -19,4 +19,25 @@ Public Class ProdServ_Estoque_Inicial_Testes
         Assert.Equal("Estoque", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Classe_ProdServ_Estoque_Inicial.Validar_Linha(New Classe_ProdServ_Estoque_Inicial_Tipos With {.Quantidade = 0}, "", Lista)).Nome_Campo)
     End Sub
 
+    ''' <summary>
+    ''' The initial stock of a lot is an effected entry with its search row (under the movement's key, as every movement's
+    ''' save writes it, which the searches and the products without movement report join) and an item naming the lot
+    ''' registered, which the lot searches (View_Prod_Serv_Lotes) and the lot stock join on.
+    ''' </summary>
+    <Fact>
+    Public Sub Estoque_inicial_de_lote_tem_linha_de_pesquisa_e_o_lote_no_item()
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Inicial As New Classe_ProdServ_Estoque_Inicial With {.Produto = New S9_Classe_Dados.Prod_Serv With {.Ordem = 5, .Tipo = "L"}}
+                Inicial.Lista_Tipos.Add(New Classe_ProdServ_Estoque_Inicial_Tipos With {.Lote = "L1", .Quantidade = 3D})
+                Inicial.Efetivar_Estoques_Iniciais().Wait()
+            End Sub)
+        Dim Inserida = Function(Tabela As String) Servidor.Valores(Servidor.Comandos.FindIndex(Function(C) C.StartsWith("INSERT [dbo].[" & Tabela & "](")))
+
+        Dim Movimento = Inserida("Movimento"), Item = Inserida("View_Movimento_Prod_Serv"), Lote = Inserida("Prod_Serv_Lote")
+        Assert.Equal(Movimento("Ordem"), Inserida("View_Movimento_Pesquisa")("Ordem"))
+        Dim Lote_Item = Inserida("View_Movimento_Prod_Serv_Lote")
+        Assert.Equal({Lote("Ordem"), Item("Ordem"), 3D}, {Lote_Item("Ordem_Prod_Serv_Lote"), Lote_Item("Ordem_Movimento_Prod_Serv"), Lote_Item("Estoque_Efetivado")})
+    End Sub
+
 End Class

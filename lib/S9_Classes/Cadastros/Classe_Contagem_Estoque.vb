@@ -319,6 +319,7 @@ Public Class Classe_Contagem_Estoque
                                                                          .Observacao = "Acerto da contagem de estoque " & Contagem.Numero & " - " & Contagem.Descricao}
                                     Contexto.Set(Of Movimento)().Add(Movimento)
                                     Contexto.SaveChanges()
+                                    Contexto.Set(Of View_Movimento_Pesquisa)().Add(View_Movimento_Pesquisa.Do_Movimento(Movimento))
                                     For Each Item In Do_Tipo
                                         Dim Produto = Produtos.First(Function(P) P.Ordem = Item.Ordem_Prod_Serv)
                                         Dim Quantidade = Math.Abs(Item.Qtde_Digitada.Value - Item.Qtde_Existente)

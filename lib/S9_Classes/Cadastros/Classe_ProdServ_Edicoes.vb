@@ -179,6 +179,7 @@ Public Class Classe_ProdServ_Edicoes
                                                      .Observacao = "Estoque inicial das edições"}
                 Contexto.Set(Of Movimento)().Add(Movimento)
                 Contexto.SaveChanges()
+                Contexto.Set(Of View_Movimento_Pesquisa)().Add(View_Movimento_Pesquisa.Do_Movimento(Movimento))
                 For Each Edicao In Com_Estoque
                     Contexto.Set(Of View_Movimento_Prod_Serv)().Add(New View_Movimento_Prod_Serv With {
                         .Ordem_Movimento = Movimento.Ordem, .Ordem_Prod_Serv = Produto.Ordem, .Codigo = Edicao.Codigo_Completo, .Nome = Produto.Nome,

@@ -165,15 +165,25 @@ Public Class Classe_ProdServ_Estoque_Inicial
                                                                     .Observacao = "Estoque inicial"}
                                Contexto.Set(Of Movimento)().Add(Movimento)
                                Salvar(Contexto, False)
+                               Contexto.Set(Of View_Movimento_Pesquisa)().Add(View_Movimento_Pesquisa.Do_Movimento(Movimento))
                                For Each Item In Linhas
-                                   Contexto.Set(Of View_Movimento_Prod_Serv)().Add(New View_Movimento_Prod_Serv With {
+                                   Dim Linha_Item = Contexto.Set(Of View_Movimento_Prod_Serv)().Add(New View_Movimento_Prod_Serv With {
                                        .Ordem_Movimento = Movimento.Ordem, .Ordem_Prod_Serv = Item_Produto.Ordem, .Codigo = Item_Produto.Codigo, .Nome = Item_Produto.Nome,
                                        .Tipo = Tipo, .Quantidade = Item.Quantidade, .Estoque_Efetivado = Item.Quantidade})
+                                   ' The item names its serial number or lot (registered first, for its key), as an entry's items do.
                                    If Tipo = Tipo_Serie Then
-                                       Contexto.Set(Of Prod_Serv_Serie)().Add(New Prod_Serv_Serie With {.Ordem_Prod_Serv = Item_Produto.Ordem, .Serie = Item.Serie, .Disponivel = True})
+                                       Dim Serie = Contexto.Set(Of Prod_Serv_Serie)().Add(New Prod_Serv_Serie With {.Ordem_Prod_Serv = Item_Produto.Ordem, .Serie = Item.Serie, .Disponivel = True})
+                                       Salvar(Contexto, False)
+                                       Linha_Item.NView_Movimento_Prod_Serv_Serie.Add(New View_Movimento_Prod_Serv_Serie With {
+                                           .Ordem_Movimento = Movimento.Ordem, .Ordem_Prod_Serv = Item_Produto.Ordem, .Ordem_Prod_Serv_Serie = Serie.Ordem, .Serie = Serie.Serie,
+                                           .Quantidade_Itens = 1D, .Estoque_Efetivado = 1D})
                                    ElseIf Tipo = Tipo_Lote Then
-                                       Contexto.Set(Of Prod_Serv_Lote)().Add(New Prod_Serv_Lote With {.Ordem_Prod_Serv = Item_Produto.Ordem, .Lote = Item.Lote.Trim(), .Quantidade = Item.Quantidade,
-                                                                                                  .Data_Fabricacao = Item.Fabricacao, .Data_Validade = Item.Validade})
+                                       Dim Lote = Contexto.Set(Of Prod_Serv_Lote)().Add(New Prod_Serv_Lote With {.Ordem_Prod_Serv = Item_Produto.Ordem, .Lote = Item.Lote.Trim(), .Quantidade = Item.Quantidade,
+                                                                                                             .Data_Fabricacao = Item.Fabricacao, .Data_Validade = Item.Validade})
+                                       Salvar(Contexto, False)
+                                       Linha_Item.NView_Movimento_Prod_Serv_Lote.Add(New View_Movimento_Prod_Serv_Lote With {
+                                           .Ordem_Movimento = Movimento.Ordem, .Ordem_Prod_Serv = Item_Produto.Ordem, .Ordem_Prod_Serv_Lote = Lote.Ordem, .Lote = Lote.Lote,
+                                           .Quantidade_Itens = Item.Quantidade, .Estoque_Efetivado = Item.Quantidade, .Data_Fabricacao = Lote.Data_Fabricacao, .Data_Validade = Lote.Data_Validade})
                                    End If
                                Next
                                Salvar(Contexto, False)

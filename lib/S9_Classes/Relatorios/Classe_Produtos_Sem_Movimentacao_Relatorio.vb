@@ -447,7 +447,8 @@ Public Class Classe_Produtos_Sem_Movimentacao_Relatorio
                     Dim Itens = From I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking()
                                 Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
                                 Join V In Contexto.Set(Of View_Movimento_Pesquisa)() On V.Ordem_Movimento Equals M.Ordem
-                                Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
+                                Group Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem Into Os = Group
+                                From O In Os.DefaultIfEmpty()
                                 Where Not I.Linha_Excluida AndAlso M.Ordem_Filial = Filial AndAlso Not M.Apagado AndAlso I.Ordem_Prod_Serv.HasValue
                                 Select I.Ordem_Prod_Serv, I.Quantidade, I.Estoque_Efetivado, M.Entrada_Saida, M.Data, O.Tipo
                     Dim Movimentados = New HashSet(Of Integer)(
