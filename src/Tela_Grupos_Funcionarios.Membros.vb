@@ -4,7 +4,7 @@ Imports S9_Funcoes
 
 ' The employee groups register's members that its first-commit piece (Tela_Grupos_Funcionarios.xaml.vb) calls and its
 ' buttons: the area's controllers (Controlador, from the screen it is placed in), the tooltips, the fields each user
-' may edit, and the new, edit, save and delete of the groups (table Grupos_Funcionarios).
+' may edit, and the new, edit, members, save and delete of the groups (table Grupos_Funcionarios).
 Partial Public Class Tela_Grupos_Funcionarios
 
     ''' <summary>The employee area's controllers, held by the screen the register is placed in.</summary>
@@ -51,6 +51,18 @@ Partial Public Class Tela_Grupos_Funcionarios
 
     Private Sub Lista_Grupos_MouseDoubleClick(sender As Object, e As Input.MouseButtonEventArgs) Handles Lista_Grupos.MouseDoubleClick
         If B_Editar.IsEnabled Then B_Editar_Click()
+    End Sub
+
+    Private WithEvents _Membros As UC_Adicionar_Funcionarios
+
+    ''' <summary>Opens the employees picker with the group's members; those chosen are its members, written with the group.</summary>
+    Private Sub B_Membros_Click() Handles B_Membros.Click
+        If Grupos.Linha Is Nothing Then Exit Sub
+        _Membros = New UC_Adicionar_Funcionarios(Tela_Raiz, Tela_Em_Si, New ObjectModel.ObservableCollection(Of S9_Classe_Dados.FuncionariosBase)(Grupos.Membros()))
+    End Sub
+
+    Private Sub _Membros_Antes_Fechar(ByRef e As Adicionar_Funcionarios_EventArgs) Handles _Membros.Antes_Fechar
+        Grupos.Linha.Lista_Funcionarios = String.Join(";", e.Lista_Funcionarios.Select(Function(F) F.Ordem))
     End Sub
 
     ''' <summary>Writes the group (a new one for a user who may include, a written one for who may change) and lists the groups again.</summary>

@@ -264,6 +264,7 @@ Public Class Classe_Funcionarios
         Dim Ordem_Anterior = Linha.Ordem
         MyBase.Gravar_Linha()
         Gravar_Sublistas(Ordem_Anterior)
+        If Ordem_Anterior = 0 Then Liberar_Tabelas_Preco(Linha.Ordem)
         If _Controlador_Filiais_Permitido IsNot Nothing Then _Controlador_Filiais_Permitido.Gravar(Linha.Ordem)
         If _Controlador_Filiais_Restrito IsNot Nothing Then _Controlador_Filiais_Restrito.Gravar(Linha.Ordem)
         If _Controlador_Op_Entradas IsNot Nothing Then _Controlador_Op_Entradas.Gravar(Linha.Ordem)
@@ -580,6 +581,20 @@ Public Class Classe_Funcionarios
             Return _Controlador_Tabelas
         End Get
     End Property
+
+    ''' <summary>
+    ''' Releases every price table to a new employee, as a table's release to all the employees does (the movements refuse
+    ''' the tables not released to him).
+    ''' </summary>
+    Private Sub Liberar_Tabelas_Preco(Ordem_Funcionario As Integer)
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            For Each Tabela In Contexto.Set(Of Tabelas_Preco)().AsNoTracking().Where(Function(T) T.Ordem > 0).ToList()
+                Contexto.Set(Of View_Funcionarios_Tab_Bloqueadas_Tabelas_Preco)().Add(New View_Funcionarios_Tab_Bloqueadas_Tabelas_Preco With {
+                    .Ordem = Tabela.Ordem, .Nome = Tabela.Nome, .Ordem_Funcionario = Ordem_Funcionario})
+            Next
+            Contexto.SaveChanges()
+        End Using
+    End Sub
 
     ''' <summary>Writes the lists read for the row (Ordem_Anterior: its key before it was written, 0 when new).</summary>
     Private Sub Gravar_Sublistas(Ordem_Anterior As Integer)

@@ -19,6 +19,14 @@ Public Class Classe_Grupos_Funcionarios
         MyBase.Gravar_Linha()
     End Sub
 
+    ''' <summary>The members of the group edited (Lista_Funcionarios: their keys, as the appointments by group read them).</summary>
+    Public Function Membros() As List(Of Funcionarios)
+        Dim Ordens = Classe_Compromissos.Ordens_Da_Lista(If(Linha Is Nothing, "", Linha.Lista_Funcionarios))
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Return Contexto.Set(Of Funcionarios)().AsNoTracking().Where(Function(F) Ordens.Contains(F.Ordem)).OrderBy(Function(F) F.Apelido).ToList()
+        End Using
+    End Function
+
     ''' <summary>Lists every group, by name.</summary>
     Public Sub Pesquisar_Todos()
         Executa_Pesquisa(Monta_Query_Pro(Contexto_Lista), 1, True, True)
