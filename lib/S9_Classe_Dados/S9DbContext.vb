@@ -84,6 +84,7 @@ Partial Public Class S9DbContext
                     Database.ExecuteSqlCommand("DROP TABLE " & Visao.Split(" "c)(2))
                     Database.ExecuteSqlCommand(Visao)
                 Next
+                Gravar_Dados_Iniciais()
             End If
             _Bases_Verificadas.Add(Conexao)
         End SyncLock
@@ -152,6 +153,23 @@ Partial Public Class S9DbContext
             "C.Ordem_Cli_For FROM Contas_Consumo C LEFT JOIN Cli_For F ON F.Ordem = C.Ordem_Cli_For",
         "CREATE VIEW Movimento_Ordem_Servico_Detalhe AS SELECT O.Ordem, F.Codigo, F.Nome, O.Ordem_Movimento, O.Empresa, O.Filial " &
             "FROM Movimento_Ordem_Servico O LEFT JOIN Movimento M ON M.Ordem = O.Ordem_Movimento LEFT JOIN Cli_For F ON F.Ordem = M.Ordem_Cli_For"}
+
+    ''' <summary>
+    ''' The plainest rows the jobs need of the tables no screen registers, written with a new database: the bank whose slips
+    ''' the program lays out (Santander, 033), Brazil (1058) and the real, three sizes and two colours for the grades, and a
+    ''' general location, department and mailing group.
+    ''' </summary>
+    Private Sub Gravar_Dados_Iniciais()
+        [Set](Of Bancos)().Add(New Bancos With {.Codigo = "033", .Nome = "Banco Santander"})
+        [Set](Of Paises)().Add(New Paises With {.Codigo = "1058", .Nome = "Brasil"})
+        [Set](Of Moedas)().Add(New Moedas With {.Codigo = 1, .Nome = "Real", .Simbolo = "R$"})
+        [Set](Of Tamanhos)().AddRange({"P", "M", "G"}.Select(Function(Nome, I) New Tamanhos With {.Codigo = CStr(I + 1), .Nome = Nome}))
+        [Set](Of Cores)().AddRange({"Branco", "Preto"}.Select(Function(Nome, I) New Cores With {.Codigo = CStr(I + 1), .Nome = Nome}))
+        [Set](Of Localizacoes)().Add(New Localizacoes With {.Codigo = "1", .Nome = "Geral"})
+        [Set](Of Departamentos)().Add(New Departamentos With {.Codigo = "1", .Nome = "Geral"})
+        [Set](Of Grupos_Mala)().Add(New Grupos_Mala With {.Codigo = "1", .Nome = "Geral"})
+        SaveChanges()
+    End Sub
 
     ''' <summary>The date and time of the database server.</summary>
     Public Function MSSQL_GetDate() As Date
