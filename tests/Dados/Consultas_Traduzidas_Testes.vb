@@ -11,8 +11,13 @@ Public Class Consultas_Traduzidas_Testes
 
     ''' <summary>Runs Acao as the employee 2 of the branch 3 on the server "sem_servidor"; gives the SQL it sent.</summary>
     Friend Shared Function Comandos(Acao As Action) As List(Of String)
+        Return Servidor(Acao).Comandos
+    End Function
+
+    ''' <summary>Runs Acao as Comandos does; gives the server with what it was sent.</summary>
+    Friend Shared Function Servidor(Acao As Action) As Sem_Servidor
         Dim Conexao = Ambiente.Banco_Dados.Conexao_Shop9, Filial = Ambiente.Filial_Atual.Instancia, Usuario = Ambiente.Usuario_Atual.Instancia
-        Using Servidor As New Sem_Servidor
+        Using Servidor_Usado As New Sem_Servidor
             Try
                 Ambiente.Banco_Dados.Conexao_Shop9 = Sem_Servidor.Conexao
                 Ambiente.Filial_Atual.Instancia = New Filiais With {.Ordem = 3}
@@ -23,7 +28,7 @@ Public Class Consultas_Traduzidas_Testes
                 Ambiente.Filial_Atual.Instancia = Filial
                 Ambiente.Usuario_Atual.Instancia = Usuario
             End Try
-            Return Servidor.Comandos
+            Return Servidor_Usado
         End Using
     End Function
 
@@ -90,6 +95,28 @@ Public Class Consultas_Traduzidas_Testes
         Assert.Contains(Resultado, Function(C) C.Contains("[Nao_Mostrar_Relatorio] <> 1"))
         Assert.Contains("[Invalido] <> 1", Telas(0))
         Assert.Contains("[Importa_XML] = 1", Telas(1))
+    End Sub
+
+    <Fact>
+    Public Sub Buscas_Dos_Cadastros_Financeiros_Da_Informacao_Do_Produto_E_Do_Preco_Completo_Traduzem()
+        Dim Cadastros = Comandos(Sub()
+                                     For Each Cadastro As IClasse_Dados_Busca_Simples In New Object() {New Classe_Caixas, New Classe_Administradora_Cartoes, New Classe_Centro_Custo,
+                                         New Classe_Contas_Bancarias, New Classe_Plano_Contas1, New Classe_Plano_Contas2, New Classe_Plano_Contas3}
+                                         Cadastro.Pesquisar("1")
+                                     Next
+                                 End Sub)
+        Dim Informacao = Comandos(Sub() Assert.Empty(New Classe_Info_Prod(5, 1, 2, 0).Compras))
+        Dim Preco = Comandos(Sub()
+                                 Dim Calculo As New Classe_Calculo_Preco_Venda_Completo
+                                 Calculo.Controlador_Filtro.Ordem_Tabela_Preco_Original = 1
+                                 Calculo.Pesquisa_Produtos()
+                             End Sub)
+
+        ' The seven registers' searches (menu lines 85, 86, 88, 89, 91, 99, 102), by code.
+        Assert.Equal(7, Cadastros.Where(Function(C) C.Contains("].[Codigo] ASC")).Count())
+        Assert.Contains(Informacao, Function(C) C.Contains("[dbo].[Cli_For]"))
+        ' The last entry date of each product.
+        Assert.Contains(Preco, Function(C) C.Contains("MAX("))
     End Sub
 
 End Class

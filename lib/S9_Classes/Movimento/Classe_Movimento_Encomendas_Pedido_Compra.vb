@@ -242,7 +242,7 @@ Public Class Classe_Movimento_Encomendas_Pedido_Compra
                              For Each Envio In Mensagens
                                  Using Cliente = Classe_Configuracoes_Email.Cliente_Smtp(Config), Mensagem = Classe_Configuracoes_Email.Nova_Mensagem(Config, Envio.Destino, _Assunto, Envio.Html)
                                      Mensagem.IsBodyHtml = True
-                                     Cliente.Send(Mensagem)
+                                     Classe_Configuracoes_Email.Enviar(Config, Cliente, Mensagem)
                                  End Using
                              Next
                          End Using
