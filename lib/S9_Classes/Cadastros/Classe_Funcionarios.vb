@@ -44,6 +44,14 @@ Public Class Classe_Funcionarios
     ''' <summary>A condition every row of the searches must also meet, checked on the rows read.</summary>
     Public Property Pesquisa_Filtro_Obrigatorio As Func(Of Funcionarios, Boolean)
 
+    ''' <summary>
+    ''' The password typed in the register's box, stored protected as the "Nova Senha" dialog stores it (what the login
+    ''' check opens); the stored one, which the box shows when a row is read, stays as it is.
+    ''' </summary>
+    Public Sub Informar_Senha(Digitada As String)
+        If Digitada <> Linha.Senha Then Linha.Senha = JaltaRio_Funcoes.Extensoes_Criptografia_Shop8.Criptografa_Texto2(Digitada)
+    End Sub
+
 #Region "Filtros"
     Public Property Controlador_Filtro As Classe_Configuracoes_Filtros_Funcionarios
         Get
@@ -264,6 +272,7 @@ Public Class Classe_Funcionarios
         Dim Ordem_Anterior = Linha.Ordem
         MyBase.Gravar_Linha()
         Gravar_Sublistas(Ordem_Anterior)
+        If Ordem_Anterior = 0 Then Liberar_Tabelas_Preco(Linha.Ordem)
         If _Controlador_Filiais_Permitido IsNot Nothing Then _Controlador_Filiais_Permitido.Gravar(Linha.Ordem)
         If _Controlador_Filiais_Restrito IsNot Nothing Then _Controlador_Filiais_Restrito.Gravar(Linha.Ordem)
         If _Controlador_Op_Entradas IsNot Nothing Then _Controlador_Op_Entradas.Gravar(Linha.Ordem)
@@ -580,6 +589,20 @@ Public Class Classe_Funcionarios
             Return _Controlador_Tabelas
         End Get
     End Property
+
+    ''' <summary>
+    ''' Releases every price table to a new employee, as a table's release to all the employees does (the movements refuse
+    ''' the tables not released to him).
+    ''' </summary>
+    Private Sub Liberar_Tabelas_Preco(Ordem_Funcionario As Integer)
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            For Each Tabela In Contexto.Set(Of Tabelas_Preco)().AsNoTracking().Where(Function(T) T.Ordem > 0).ToList()
+                Contexto.Set(Of View_Funcionarios_Tab_Bloqueadas_Tabelas_Preco)().Add(New View_Funcionarios_Tab_Bloqueadas_Tabelas_Preco With {
+                    .Ordem = Tabela.Ordem, .Nome = Tabela.Nome, .Ordem_Funcionario = Ordem_Funcionario})
+            Next
+            Contexto.SaveChanges()
+        End Using
+    End Sub
 
     ''' <summary>Writes the lists read for the row (Ordem_Anterior: its key before it was written, 0 when new).</summary>
     Private Sub Gravar_Sublistas(Ordem_Anterior As Integer)
