@@ -199,12 +199,14 @@ Public Class View_Movimento_Pesquisa
     End Property
 
     ''' <summary>
-    ''' The search row of a movement written without the movement screens (stock count adjustments, initial stocks), as
-    ''' every movement's save keeps it: under the movement's key, with its number, date, branch, kind and effected flags.
+    ''' The search row of a movement written without the movement screens (stock count adjustments, initial stocks, tab
+    ''' account closes), as every movement's save keeps it: under the movement's key, with its number, date, branch,
+    ''' customer, seller, kind and effected flags.
     ''' </summary>
     Public Shared Function Do_Movimento(Movimento As Movimento) As View_Movimento_Pesquisa
         Return New View_Movimento_Pesquisa With {.Ordem = Movimento.Ordem, .Ordem_Movimento = Movimento.Ordem, .Sequencia = Movimento.Sequencia,
             .Numero = CStr(Movimento.Sequencia), .Data = Movimento.Data, .Ordem_Filial = Movimento.Ordem_Filial, .Entrada_Saida = Movimento.Entrada_Saida,
+            .Ordem_Cli_For = Movimento.Ordem_Cli_For, .Ordem_Vendedor1 = Movimento.Ordem_Vendedor1,
             .Tipo = Movimento.Tipo_Operacao, .Tipo_Operacao = Movimento.Tipo_Operacao, .Estoque_Efetivado = Movimento.Efetivado_Estoque.GetValueOrDefault(),
             .Financeiro_Efetivado = Movimento.Efetivado_Financeiro}
     End Function

@@ -261,9 +261,9 @@ Public Class Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2
                                              .Preco_Total_Prod = Fechamento.Valor_Total, .Preco_Final_Somado = Fechamento.Valor_Total}
         Contexto.Set(Of Movimento)().Add(Movimento)
         Contexto.SaveChanges()
-        Contexto.Set(Of View_Movimento_Pesquisa)().Add(New View_Movimento_Pesquisa With {
-            .Ordem = Movimento.Ordem, .Ordem_Movimento = Movimento.Ordem, .Data = Movimento.Data, .Ordem_Cli_For = Movimento.Ordem_Cli_For, .Ordem_Filial = Movimento.Ordem_Filial,
-            .Ordem_Operacao = Ordem_Operacao, .Tipo = Tipo, .Tipo_Operacao = Tipo, .Entrada_Saida = Saida, .Ordem_Vendedor1 = Movimento.Ordem_Vendedor1, .Financeiro_Efetivado = Gerar_Receber})
+        Dim Pesquisa = View_Movimento_Pesquisa.Do_Movimento(Movimento)
+        Pesquisa.Ordem_Operacao = Ordem_Operacao
+        Contexto.Set(Of View_Movimento_Pesquisa)().Add(Pesquisa)
         For Each Produto In Lancamentos.Where(Function(L) L.Ordem_Prod_Serv <> 0).GroupBy(Function(L) L.Ordem_Prod_Serv)
             Dim Quantidade = Produto.Sum(Function(L) If(L.Tipo_Operacao = "E", -1D, 1D) * L.Qtde_Base)
             Dim Total = Produto.Sum(Function(L) If(L.Tipo_Operacao = "E", -1D, 1D) * L.Valor_Base)
