@@ -288,4 +288,19 @@ Public Class NFe_Testes
                      {CStr(Documento.Ordem_Movimento), Documento.Serie, Documento.Numero, Documento.Chave_Acesso, Documento.Protocolo_Autorizacao, Documento.Data_Emissao.Value.ToString("dd/MM/yyyy")})
     End Sub
 
+    <Fact>
+    Public Sub Documentos_Lidos_Dao_A_Linha_Do_Movimento()
+        ' A movement with no document yet (a new sale before its NF-e): the exit-date request, the entry's third party
+        ' check and the SAT e-mail read Linha, an empty row of the movement.
+        Consultas_Traduzidas_Testes.Comandos(Sub()
+                                                 Dim Documentos As New Classe_Movimento_Documentos_Fiscais
+                                                 Documentos.Pesquisar(8)
+                                                 Assert.Equal(8, Documentos.Linha.Ordem_Movimento)
+                                                 Assert.True(String.IsNullOrEmpty(Documentos.Linha.Modelo))
+                                                 Assert.False(Documentos.Acha1("59", 9))
+                                                 Assert.Equal(9, Documentos.Linha.Ordem_Movimento)
+                                                 Assert.True(String.IsNullOrEmpty(Documentos.Linha.XML_Autorizacao))
+                                             End Sub)
+    End Sub
+
 End Class

@@ -719,6 +719,8 @@ Public Class Classe_Movimento_NFe
                                                     End Try
                                                 End Function)
         Mensagem = ""
+        ' The movement's documents now hold the note sent (once authorised).
+        If _Controlador_Movimento IsNot Nothing AndAlso _Controlador_Movimento.Linha IsNot Nothing Then _Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(_Controlador_Movimento.Linha.Ordem)
         If Erro IsNot Nothing Then
             Nota_Enviada_Com_Erro = True
             Lista_Erros.Add(Erro.Message)

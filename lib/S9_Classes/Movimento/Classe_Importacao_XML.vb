@@ -293,14 +293,15 @@ Public Class Classe_Importacao_XML
         Dim Nota = _NFe_Serializada.nfeProc.NFe.infNFe
         Dim Movimento = Controlador_Movimento.Linha
 
-        With Controlador_Movimento.Controlador_Documentos_Fiscais
-            If .Linha Is Nothing Then .Nova_Linha()
-            .Linha.Modelo = If(Nota.ide.mod, "55")
-            .Linha.Serie = Nota.ide.serie
-            .Linha.Numero = Nota.ide.nNF
-            .Linha.Data_Emissao = Nota.ide.Data_Emissao
-            .Linha.Chave_Acesso = Nota.Chave
-            .Linha.Tipo_Documento = "Nota de Terceiro"
+        ' The supplier's note of the entry (its third party note, which the entry screen shows and writes).
+        Dim Entrada = TryCast(Controlador_Movimento, Classe_Movimento_Entrada_Tela_Entrada)
+        With If(Entrada Is Nothing, Controlador_Movimento.Controlador_Documentos_Fiscais.Linha, Entrada.Nota_Terceiro)
+            .Modelo = If(Nota.ide.mod, "55")
+            .Serie = Nota.ide.serie
+            .Numero = Nota.ide.nNF
+            .Data_Emissao = Nota.ide.Data_Emissao
+            .Chave_Acesso = Nota.Chave
+            .Tipo_Documento = Classe_Movimento_Entrada_Tela_Entrada.Tipo_Documento_Terceiro
         End With
         If Detalhe_Vendedor1.Valor_Salvar IsNot Nothing Then Movimento.Ordem_Vendedor1 = CInt(Detalhe_Vendedor1.Valor_Salvar)
         If Detalhe_Vendedor2.Valor_Salvar IsNot Nothing Then Movimento.Ordem_Vendedor2 = CInt(Detalhe_Vendedor2.Valor_Salvar)

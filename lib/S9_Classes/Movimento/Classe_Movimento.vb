@@ -683,6 +683,7 @@ Public MustInherit Class Classe_Movimento
         If Ambiente.Filial_Atual.Instancia IsNot Nothing Then Linha.Ordem_Filial = CInt(Ambiente.Filial_Atual.Instancia.Ordem)
         Linha.Data = Date.Today
         _Controlador_DAV = Nothing
+        If _Controlador_Documentos_Fiscais IsNot Nothing Then _Controlador_Documentos_Fiscais.Linha = New Movimento_Documentos_Fiscais
         Linha.Entrada_Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Entrada_Saida_Enum))
         If _Controlador_Operacoes IsNot Nothing AndAlso _Controlador_Operacoes.Linha IsNot Nothing Then Linha.Tipo_Operacao = _Controlador_Operacoes.Linha.Tipo
         Controlador_Itens.Controlador_Movimento = Me
@@ -690,12 +691,13 @@ Public MustInherit Class Classe_Movimento
         Movimento_Alterado = False
     End Sub
 
-    ''' <summary>Reads the movement with its items.</summary>
+    ''' <summary>Reads the movement with its items and fiscal documents.</summary>
     Public Overrides Function Acha1(Ordem As Long, Optional Incluir As String() = Nothing, Optional Novo_Contexto As Boolean = False) As Boolean
         If Not MyBase.Acha1(Ordem, Incluir, Novo_Contexto) Then Return False
         _Controlador_DAV = Nothing
         Controlador_Itens.Controlador_Movimento = Me
         Controlador_Itens.Pesquisar()
+        Controlador_Documentos_Fiscais.Pesquisar(Linha.Ordem)
         RaiseEvent Controlador_Itens_Pesquisa_Concluida()
         ' The row keeps who held the movement when it was read (the screen decides by it); the
         ' current employee takes it now when it was free, or waits in its queue.

@@ -10,6 +10,7 @@ Public Class Classe_Movimento_Documentos_Fiscais
 
     Public Sub New()
         MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+        Linha = New Movimento_Documentos_Fiscais
     End Sub
 
     Private _Controlador_NFe_Eventos As Classe_NFe_Eventos
@@ -55,11 +56,14 @@ Public Class Classe_Movimento_Documentos_Fiscais
         End Using
     End Sub
 
-    ''' <summary>Reads the documents of the movement into Lista.</summary>
+    ''' <summary>
+    ''' Reads the documents of the movement into Lista, and its (last) document into Linha: a new empty row when it has none.
+    ''' </summary>
     Public Overloads Sub Pesquisar(Ordem_Movimento As Integer)
         Executa_Pesquisa(Contexto_Lista.Set(Of Movimento_Documentos_Fiscais)().
                             Where(Function(D) D.Ordem_Movimento = Ordem_Movimento).
                             OrderBy(Function(D) D.Ordem), 1)
+        Linha = If(Lista?.OfType(Of Movimento_Documentos_Fiscais)().LastOrDefault(), New Movimento_Documentos_Fiscais With {.Ordem_Movimento = Ordem_Movimento})
     End Sub
 
     ''' <summary>Whether the movement has a document of the model read by Pesquisar.</summary>
@@ -74,14 +78,16 @@ Public Class Classe_Movimento_Documentos_Fiscais
     End Function
 
 #Region "Documento do modelo"
-    ''' <summary>Reads the movement's (last) document of the model into Linha; False when it has none.</summary>
+    ''' <summary>Reads the movement's (last) document of the model into Linha; False, with a new empty row, when it has none.</summary>
     Public Overloads Function Acha1(Modelo As String, Ordem_Movimento As Integer) As Boolean
         Dim Ordem As Integer
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
             Ordem = Contexto.Set(Of Movimento_Documentos_Fiscais)().Where(Function(D) D.Ordem_Movimento = Ordem_Movimento AndAlso D.Modelo = Modelo).
                         OrderByDescending(Function(D) D.Ordem).Select(Function(D) D.Ordem).FirstOrDefault()
         End Using
-        Return Ordem <> 0 AndAlso Acha1(CLng(Ordem))
+        If Ordem <> 0 AndAlso Acha1(CLng(Ordem)) Then Return True
+        Linha = New Movimento_Documentos_Fiscais With {.Ordem_Movimento = Ordem_Movimento}
+        Return False
     End Function
 #End Region
 
