@@ -62,6 +62,8 @@ Public Class S9DbContext_Testes
         Assert.Matches("create table \[dbo\]\.\[Prod_Serv_Composicao\] \([^;]*\[Quantidade\] \[decimal\]\(18, 3\)", Script)
         Assert.Matches("create table \[dbo\]\.\[View_Movimento_Prod_Serv\] \([^;]*\[Preco_Unitario\] \[decimal\]\(18, 4\)[^;]*\[Quantidade\] \[decimal\]\(18, 3\)", Script)
         Assert.Matches("create table \[dbo\]\.\[View_Movimento_Prod_Serv\] \([^;]*\[Preco_Total\] \[decimal\]\(18, 2\)", Script)
+        ' A count's difference of -0.125 keeps its third place.
+        Assert.Matches("create table \[dbo\]\.\[Contagem_Estoque_Itens\] \([^;]*\[Diferenca\] \[decimal\]\(18, 3\)", Script)
     End Sub
 
     <Fact>
