@@ -116,7 +116,7 @@ Partial Public Class S9DbContext
             "FROM Financeiro_Contas C LEFT JOIN Cli_For F ON F.Ordem = C.Ordem_Cli_For",
         "CREATE VIEW View_Financeiro_Contas_Bancarias_Lancamentos AS SELECT L.Ordem, L.Tela_Origem, L.Ordem_Conta_Bancaria, B.Codigo AS Codigo_Conta_Bancaria, " &
             "B.Nome AS Nome_Conta_Bancaria, L.Ordem_Filial, L.Ordem_Cli_For, L.Data_Emissao, L.Data_Gravacao, L.Numero_Documento, L.Tipo_Documento, L.Descricao, L.Valor, " &
-            "L.Credito_Debito, L.Consolidado, NULL AS Cartao_Numero, NULL AS Cheque_Numero, NULL AS Codigo_Administradoras_Cartao, NULL AS Codigo_Cliente, " &
+            "L.Credito_Debito, L.Consolidado, NULL AS Cartao_Numero, L.Cheque_Numero, NULL AS Codigo_Administradoras_Cartao, NULL AS Codigo_Cliente, " &
             "NULL AS Codigo_Tipo_Conta, NULL AS Data_Vencimento, 0 AS Ordem_Caixa, 0 AS Ordem_Financeiro_Relacao, 0 AS Ordem_Fornecedor_Custodia_Desconto, " &
             "NULL AS Ordem_Renegociado_Agrupado, NULL AS Pagar_Receber, NULL AS Situacao, NULL AS Tag, NULL AS Tipo, NULL AS Tipo_Conta, NULL AS Tipo_Recebido_Pago, " &
             "CAST(0 AS decimal(18, 2)) AS Valor_Taxa, CAST(0 AS decimal(18, 2)) AS Valor_Juros, L.Ordem AS Ordem_Lancamento_Bancario, L.Valor AS Valor_Base, " &

@@ -20,4 +20,12 @@ Public Class Lancamentos_Bancarios_Relatorios_Testes
         Assert.Equal({"A", "A"}, Classe_Lanc_Banc_Relatorio.Escolher(Lancamentos, Tipo_Relatorios_Contas.Lancamento, Nothing, Nothing, False, True, True).Select(Function(L) L.Conta))
     End Sub
 
+    <Fact>
+    Public Sub Numero_Do_Cheque_Do_Lancamento_Chega_Ao_Relatorio_De_Cheques()
+        ' The entry keeps the number of its cheque and the entries view the report reads gives it.
+        Assert.Matches("create table \[dbo\]\.\[Financeiro_Contas_Bancarias_Lancamentos\] \([^;]*\[Cheque_Numero\]", Sem_Servidor.Esquema)
+        Dim Visao = S9DbContext.Visoes.Single(Function(V) V.StartsWith("CREATE VIEW View_Financeiro_Contas_Bancarias_Lancamentos "))
+        Assert.Matches("\bL\.Cheque_Numero,", Visao)
+    End Sub
+
 End Class

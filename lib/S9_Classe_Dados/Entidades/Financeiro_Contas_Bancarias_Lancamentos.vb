@@ -80,6 +80,17 @@ Public Class Financeiro_Contas_Bancarias_Lancamentos
         End Set
     End Property
 
+    ''' <summary>The number of the cheque the entry pays or deposits (the bank entries report's cheques).</summary>
+    Private _Cheque_Numero As String
+    Public Property Cheque_Numero As String
+        Get
+            Return _Cheque_Numero
+        End Get
+        Set(value As String)
+            SetProperty(_Cheque_Numero, value)
+        End Set
+    End Property
+
     Private _Tipo_Documento As String
     Public Property Tipo_Documento As String
         Get

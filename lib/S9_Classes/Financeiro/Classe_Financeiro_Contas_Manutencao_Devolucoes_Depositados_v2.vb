@@ -60,7 +60,7 @@ Public Class Classe_Financeiro_Contas_Manutencao_Devolucoes_Depositados_v2
                             .Valor_Total = Cheque.Valor_Total + Juros(I) + Taxas(I), .Tela_Origem = Tela_Origem.ToString()})
                         Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)().Add(New Financeiro_Contas_Bancarias_Lancamentos With {
                             .Ordem_Conta_Bancaria = Conta_Bancaria, .Ordem_Filial = Cheque.Ordem_Filial, .Ordem_Cli_For = Cheque.Ordem_Cli_For,
-                            .Data_Emissao = Data, .Data_Gravacao = Date.Now, .Numero_Documento = Cheque.Cheque_Numero, .Descricao = Descricao,
+                            .Data_Emissao = Data, .Data_Gravacao = Date.Now, .Numero_Documento = Cheque.Cheque_Numero, .Cheque_Numero = Cheque.Cheque_Numero, .Descricao = Descricao,
                             .Valor = Cheque.Valor_Total, .Credito_Debito = Codigo(Credito_Debito.Debito), .Tela_Origem = Tela_Origem.ToString()})
                         Devolveu = True
                     Next
