@@ -97,6 +97,67 @@ Public Class View_Prod_Serv_Grade
         End Set
     End Property
 
+    ''' <summary>The item's barcode and additional codes 1 to 5, typed in the product register's grade.</summary>
+    Private _Codigo_Barra As String
+    Public Property Codigo_Barra As String
+        Get
+            Return _Codigo_Barra
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_Barra, value)
+        End Set
+    End Property
+
+    Private _Codigo_Adicional1 As String
+    Public Property Codigo_Adicional1 As String
+        Get
+            Return _Codigo_Adicional1
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_Adicional1, value)
+        End Set
+    End Property
+
+    Private _Codigo_Adicional2 As String
+    Public Property Codigo_Adicional2 As String
+        Get
+            Return _Codigo_Adicional2
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_Adicional2, value)
+        End Set
+    End Property
+
+    Private _Codigo_Adicional3 As String
+    Public Property Codigo_Adicional3 As String
+        Get
+            Return _Codigo_Adicional3
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_Adicional3, value)
+        End Set
+    End Property
+
+    Private _Codigo_Adicional4 As String
+    Public Property Codigo_Adicional4 As String
+        Get
+            Return _Codigo_Adicional4
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_Adicional4, value)
+        End Set
+    End Property
+
+    Private _Codigo_Adicional5 As String
+    Public Property Codigo_Adicional5 As String
+        Get
+            Return _Codigo_Adicional5
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_Adicional5, value)
+        End Set
+    End Property
+
     ''' <summary>The item's stock at the current branch, as the product register's grade lists it (not stored).</summary>
     <NotMapped>
     Public Property Estoque_Atual As Decimal

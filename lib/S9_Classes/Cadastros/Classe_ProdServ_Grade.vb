@@ -86,7 +86,11 @@ Public Class Classe_ProdServ_Grade
     Public Function Adiciona_Grades(Tamanhos As List(Of Tamanhos), Cores As List(Of Cores), ByRef Mensagem_Erro As String) As ObservableCollection(Of View_Prod_Serv_Grade)
         Dim Existentes = Lista.Cast(Of View_Prod_Serv_Grade)().ToList()
         Dim Repetidas As New List(Of String)
-        Dim Novas = Novas_Grades(Ordem_Prod_Serv, Tamanhos, Cores, Existentes, Repetidas)
+        Dim Produto As Integer = Ordem_Prod_Serv, Codigo As String
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Codigo = Contexto.Set(Of Prod_Serv)().Where(Function(P) P.Ordem = Produto).Select(Function(P) P.Codigo).FirstOrDefault()
+        End Using
+        Dim Novas = Novas_Grades(Ordem_Prod_Serv, Codigo, Tamanhos, Cores, Existentes, Repetidas)
         Mensagem_Erro = ""
         If Tamanhos Is Nothing OrElse Cores Is Nothing OrElse Tamanhos.Count = 0 OrElse Cores.Count = 0 Then
             Mensagem_Erro = "Selecione ao menos um tamanho e uma cor."
@@ -104,8 +108,12 @@ Public Class Classe_ProdServ_Grade
         Return New ObservableCollection(Of View_Prod_Serv_Grade)(Novas)
     End Function
 
-    ''' <summary>The items of each size and colour that Existentes lacks; the pairs it already has go to Repetidas.</summary>
-    Public Shared Function Novas_Grades(Ordem_Prod_Serv As Integer, Tamanhos As IEnumerable(Of Tamanhos), Cores As IEnumerable(Of Cores), Existentes As IEnumerable(Of View_Prod_Serv_Grade), Repetidas As List(Of String)) As List(Of View_Prod_Serv_Grade)
+    ''' <summary>
+    ''' The items of each size and colour that Existentes lacks, with their names and their code (the product's code Codigo_Prod_Serv,
+    ''' then the last 3 characters of the size's and of the colour's code, zero-filled, as a change of the product's code writes
+    ''' them); the pairs it already has go to Repetidas.
+    ''' </summary>
+    Public Shared Function Novas_Grades(Ordem_Prod_Serv As Integer, Codigo_Prod_Serv As String, Tamanhos As IEnumerable(Of Tamanhos), Cores As IEnumerable(Of Cores), Existentes As IEnumerable(Of View_Prod_Serv_Grade), Repetidas As List(Of String)) As List(Of View_Prod_Serv_Grade)
         Dim Novas As New List(Of View_Prod_Serv_Grade)
         If Tamanhos Is Nothing OrElse Cores Is Nothing Then Return Novas
         For Each Tamanho In Tamanhos
@@ -115,7 +123,8 @@ Public Class Classe_ProdServ_Grade
                     Repetidas.Add(Tamanho.Codigo & "/" & Cor.Codigo)
                 Else
                     Novas.Add(New View_Prod_Serv_Grade With {.Ordem_Prod_Serv = Ordem_Prod_Serv, .Ordem_Tamanho = Tamanho.Ordem, .Codigo_Tamanho = Tamanho.Codigo,
-                                                             .Ordem_Cor = Cor.Ordem, .Codigo_Cor = Cor.Codigo})
+                                                             .Ordem_Cor = Cor.Ordem, .Codigo_Cor = Cor.Codigo, .Nome_Tamanho = Tamanho.Nome, .Nome_Cor = Cor.Nome,
+                                                             .Codigo = Codigo_Prod_Serv & Right("000" & Tamanho.Codigo, 3) & Right("000" & Cor.Codigo, 3)})
                 End If
             Next
         Next
