@@ -288,7 +288,7 @@ Partial Public Class Tela_Plano_Contas_Nivel2_Basico
 
         ' When a record is found, the code is locked and the dirty baseline is retaken. A
         ' record marked Fixo leaves the whole data grid read-only.
-        If Controlador.Acha1(_Codigo_Int) Then
+        If Controlador.Acha1(_Codigo_Int, False) Then
             Codigo.IsEnabled = False
             _DChecker.Start()
 
@@ -481,7 +481,7 @@ Partial Public Class Tela_Plano_Contas_Nivel2_Basico
 
     Private Sub Selecionar_Item_da_Lista()
 
-        Dim linha As View_Plano_Contas2 = Lista_Cadastrados.SelectedItem
+        Dim linha As Plano_Contas2 = Lista_Cadastrados.SelectedItem
         If linha Is Nothing Then Exit Sub
         _Controlador.Acha1(linha.Ordem, True)
 
@@ -548,8 +548,7 @@ Partial Public Class Tela_Plano_Contas_Nivel2_Basico
         e.Handled = True
         ' The handling is queued on the UI thread through the dispatcher instead of running
         ' inside the controller's event.
-        Me.Dispatcher.BeginInvoke(New UiCallback(Sub()
-                                                   End Sub))
+        Me.Dispatcher.BeginInvoke(New UiCallback(Sub() terminou_Pesquisar(e)))
 
     End Sub
 

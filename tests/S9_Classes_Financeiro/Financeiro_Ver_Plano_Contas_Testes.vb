@@ -23,4 +23,20 @@ Public Class Financeiro_Ver_Plano_Contas_Testes
         Assert.Equal("Energia", Busca.Single().Plano_Contas_Filhos.Single().Plano_Contas_Filhos.Single().Nome)
     End Sub
 
+    <Fact>
+    Public Sub Cadastro_Basico_Do_Nivel2_Lista_As_Contas_E_Acha_O_Codigo_Digitado_Pelo_Codigo()
+        ' The code typed (3) is looked up as the code, not as the row's key.
+        Dim Sql = Consultas_Traduzidas_Testes.Comandos(Sub() Assert.False(New Classe_Plano_Contas2().Acha1(3, False)))
+        Assert.Contains(Sql, Function(C) C.Contains("WHERE N'3' = [Extent1].[Codigo]"))
+
+        ' The list shows the accounts the search reads, by members they have.
+        Dim Tela = IO.File.ReadAllText(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Financeiro_Ver_Plano_Contas_Testes).Assembly.Location),
+                                                       "..", "..", "..", "..", "src", "Tela_Plano_Contas_Nivel2_Basico.xaml"))
+        Assert.Contains("ItemsSource=""{Binding Lista}""", Tela)
+        Dim Membros = Text.RegularExpressions.Regex.Matches(Tela, "DisplayMemberBinding=""\{Binding (\w+)\}""").Cast(Of Text.RegularExpressions.Match)().
+            Select(Function(M) M.Groups(1).Value).Where(Function(M) M <> "Ordem_Filial").ToList()
+        Assert.Equal(2, Membros.Count)
+        Assert.All(Membros, Sub(M) Assert.NotNull(GetType(Plano_Contas2).GetProperty(M)))
+    End Sub
+
 End Class

@@ -1,3 +1,4 @@
+Imports System.ComponentModel.DataAnnotations.Schema
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
@@ -53,6 +54,29 @@ Public Class Plano_Contas2
         End Get
         Set(value As Integer)
             SetProperty(_Ordem_Plano_Contas1, value)
+        End Set
+    End Property
+
+    ''' <summary>The code and name of the level 1 account, as the register's list shows them (not stored).</summary>
+    Private _Codigo_Plano_Contas1 As String
+    <NotMapped>
+    Public Property Codigo_Plano_Contas1 As String
+        Get
+            Return _Codigo_Plano_Contas1
+        End Get
+        Set(value As String)
+            SetProperty(_Codigo_Plano_Contas1, value)
+        End Set
+    End Property
+
+    Private _Nome_Plano_Contas1 As String
+    <NotMapped>
+    Public Property Nome_Plano_Contas1 As String
+        Get
+            Return _Nome_Plano_Contas1
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Plano_Contas1, value)
         End Set
     End Property
 

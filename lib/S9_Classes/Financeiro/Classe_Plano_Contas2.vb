@@ -27,4 +27,19 @@ Public Class Classe_Plano_Contas2
         MyBase.Gravar_Linha()
     End Sub
 
+    ''' <summary>Searches as every register does; each account listed shows the code and name of its level 1 account.</summary>
+    Public Overrides Sub Executa_Pesquisa(Optional Consulta As IQueryable = Nothing, Optional Pagina As Integer = 0, Optional Atualizar As Boolean = False,
+                                          Optional Sem_Rastreamento As Boolean = False, Optional Acrescentar As Boolean = False,
+                                          Optional Selecionar_Primeira As Boolean = False, Optional Sem_Evento As Boolean = False)
+        MyBase.Executa_Pesquisa(Consulta, Pagina, Atualizar, Sem_Rastreamento, Acrescentar, Selecionar_Primeira, Sem_Evento)
+        If Lista Is Nothing Then Exit Sub
+        Dim Contas = Lista.OfType(Of Plano_Contas2)().ToList()
+        Dim Ordens = Contas.Select(Function(P) P.Ordem_Plano_Contas1).Distinct().ToList()
+        Dim Niveis1 = Contexto_Lista.Set(Of Plano_Contas1)().AsNoTracking().Where(Function(P) Ordens.Contains(P.Ordem)).ToDictionary(Function(P) P.Ordem)
+        For Each Conta In Contas.Where(Function(P) Niveis1.ContainsKey(P.Ordem_Plano_Contas1))
+            Conta.Codigo_Plano_Contas1 = Niveis1(Conta.Ordem_Plano_Contas1).Codigo
+            Conta.Nome_Plano_Contas1 = Niveis1(Conta.Ordem_Plano_Contas1).Nome
+        Next
+    End Sub
+
 End Class
