@@ -39,8 +39,9 @@ Public Class Classe_NFe_Eventos
     End Property
 
     ''' <summary>
-    ''' Reads the movement's note of the kind given (NFC-e model 65, else NF-e model 55) and its last event of the type
-    ''' set, or starts a new event of the note.
+    ''' Reads the movement's note of the kind given (NFC-e model 65, else NF-e model 55), which becomes the movement's
+    ''' document (Controlador_Documentos_Fiscais.Linha) the screens read, and its last event of the type set, or starts a
+    ''' new event of the note.
     ''' </summary>
     Public Sub Encontra_NFe(Identificacao As Identificacao_Documento)
         If Controlador_Movimento Is Nothing OrElse Controlador_Movimento.Linha Is Nothing Then Throw New InvalidOperationException("Encontre a movimentação da nota.")
@@ -51,6 +52,7 @@ Public Class Classe_NFe_Eventos
             _Documento = Contexto.Set(Of Movimento_Documentos_Fiscais)().
                             Where(Function(D) D.Ordem_Movimento = Ordem_Movimento AndAlso D.Modelo = Modelo).
                             OrderByDescending(Function(D) D.Ordem).FirstOrDefault()
+            If _Documento IsNot Nothing Then Controlador_Movimento.Controlador_Documentos_Fiscais.Linha = _Documento
             Dim Chave = If(_Documento Is Nothing, "", _Documento.Chave_Acesso)
             Dim Ultimo = Contexto.Set(Of NFe_Eventos)().
                             Where(Function(E) E.Ordem_Movimento = Ordem_Movimento AndAlso E.Chave_NFe = Chave AndAlso E.Tipo_Evento = Codigo_Evento).
