@@ -24,6 +24,28 @@ Public Class Fiscal_ECF_Testes
         Assert.Throws(Of ImpressoraFiscalException)(Function() Dados_Resposta_ECF.Ler({"Marca=Bematech"}))
     End Sub
 
+    ''' <summary>The state the printer's file gives is read as a state and written in the installation's parameters.</summary>
+    <Fact>
+    Public Sub Estado_Da_Impressora_E_Gravado_Nos_Parametros()
+        Dim Geral = S9_Ambiente.Ambiente.Fiscal.Geral.Instancia
+        S9_Ambiente.Ambiente.Fiscal.Geral.Instancia = New S9_Ambiente.Ambiente.Fiscal.Geral
+        Try
+            Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+                Sub()
+                    Dim Dados = Dados_Resposta_ECF.Ler({"Marca=Bematech", "Modelo=MP-4200 FI", "Numero_Serie=BE091210100011223344", "Estado=SP"})
+                    Dim Config As New Classe_Fiscal_Grava_Config_Filial_Somente_Cadastro With {
+                        .Estado = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Item(Of S9_Ambiente.Enumerador.Estados, String)(Dados.Estado, False)}
+                    Config.Detalhe_Filial.Desabilita_Buscas = True
+                    Config.Detalhe_Filial.Valor_Salvar = 3
+                    Config.Gravar_Parâmetros().Wait()
+                End Sub)
+            Assert.Equal("SP", Servidor.Valores.Last()("Estado"))
+            Assert.Equal("SP", S9_Ambiente.Ambiente.Fiscal.Geral.Instancia.Estado)
+        Finally
+            S9_Ambiente.Ambiente.Fiscal.Geral.Instancia = Geral
+        End Try
+    End Sub
+
     <Fact>
     Public Sub Parametros_Da_Impressora_Fiscal_Exigem_O_Caixa()
         Dim Controlador As New Classe_Fiscal_Parametros_Fiscal With {.Linha = New S9_Classe_Dados.Parametros_Fiscal}
