@@ -32,49 +32,42 @@ Partial Public Class Menu_Fiscal_Conteudo
 
     Private Async Sub MenuFiscal_Click(sender As Object, e As RoutedEventArgs)
 
-        Select Case CType(sender, Object)
+        ' The Menu hears the click of the item container that shows a line (TextBlock): the line is that container's item.
+        Dim Linha_Clicada As Object = Menu_Item.ItemContainerGenerator.ItemFromContainer(CType(e.OriginalSource, DependencyObject))
 
-            Case Menu_Fiscal_LX
+        Select Case True
+
+            Case Linha_Clicada Is Menu_Fiscal_LX
 
                 ' Passing EMITINDO_LX lets the X reading run while that state is current, without
                 ' requiring the printer to be idle.
-                Try
-                    Await Menu_Fiscal_Executar_Com_ECF(Function() As Tasks.Task
-                                                           ' Task.Run keeps the printer command off the UI
-                                                           ' thread, and any exception it throws comes back
-                                                           ' through this Await.
-                                                           Return Tasks.Task.Run(Sub() Classe_Fiscal_Menu_Fiscal.Leitura_X())
-                                                       End Function,
-                                                       Enumerador.Estados.EMITINDO_LX)
-                Catch ex As Exception
-                    Dialogo_Modal.Mostrar("Menu Fiscal", ex.Message, Nothing, Nothing, Nothing, False, "OK", Tamanhos_Dialogo_Modal.Pequeno)
-                End Try
+                Await Executar_Na_Impressora(AddressOf Classe_Fiscal_Menu_Fiscal.Leitura_X, Enumerador.Estados.EMITINDO_LX)
 
-            Case Menu_Fiscal_LMF
+            Case Linha_Clicada Is Menu_Fiscal_LMF
                 ' The screen is built only after the checks pass, because it is passed as a Func
                 ' and not as an instance.
                 Menu_Fiscal_Exibir_Tela_Com_ECF(Function() New UC_Fiscal_Rel_LMF(_Tela_Pai.Tela_Raiz, _Tela_Pai.Tela_Em_Si), Enumerador.Estados.EMITINDO_RZ)
 
-            Case Menu_Fiscal_Espelho_MFD
+            Case Linha_Clicada Is Menu_Fiscal_Espelho_MFD
                 Menu_Fiscal_Exibir_Tela_Com_ECF(Function() New UC_Fiscal_Rel_Espelho_MFD(_Tela_Pai.Tela_Raiz, _Tela_Pai.Tela_Em_Si), Enumerador.Estados.EMITINDO_RZ)
 
-            Case Menu_Fiscal_Registros_PAF_ECF
+            Case Linha_Clicada Is Menu_Fiscal_Registros_PAF_ECF
                 ' From the fiscal menu the registers are of this computer's printer, so its selector is hidden.
                 Menu_Fiscal_Exibir_Tela_Com_ECF(Function() New UC_Fiscal_Registros_PAF(True), Enumerador.Estados.EMITINDO_RZ)
 
-            Case Menu_Fiscal_Arq_MF
+            Case Linha_Clicada Is Menu_Fiscal_Arq_MF
                 Menu_Fiscal_Exibir_Tela_Com_ECF(Function() New UC_Fiscal_Rel_Arq_MF(New UC_Fiscal_Rel_Arq_MF.Tipo_Geracao With {.Titulo = "Arquivo MF",
                                                                                                                                .Borda_Externa = Ambiente.Estilo_Borda_Fundo_Modulos.Superior_Direita_Esquerda,
                                                                                                                                .Arquivo = Enumerador.Fiscal_Tipo_Leitura_MF.MFD,
                                                                                                                                .Tipo_Intervalo = Enumerador.Fiscal_Intervalo_Geracao_Arquivos.COO}), Enumerador.Estados.EMITINDO_RZ)
 
-            Case Menu_Fiscal_Arq_MFD
+            Case Linha_Clicada Is Menu_Fiscal_Arq_MFD
                 Menu_Fiscal_Exibir_Tela_Com_ECF(Function() New UC_Fiscal_Rel_Arq_MF(New UC_Fiscal_Rel_Arq_MF.Tipo_Geracao With {.Titulo = "Arquivo MFD",
                                                                                                                                .Borda_Externa = Ambiente.Estilo_Borda_Fundo_Modulos.Superior_Direita_Esquerda,
                                                                                                                                .Arquivo = Enumerador.Fiscal_Tipo_Leitura_MF.MF,
                                                                                                                                .Tipo_Intervalo = Enumerador.Fiscal_Intervalo_Geracao_Arquivos.COO}), Enumerador.Estados.EMITINDO_RZ)
 
-            Case Menu_Fiscal_Arq_AC
+            Case Linha_Clicada Is Menu_Fiscal_Arq_AC
                 ' Unlike the MF and MFD entries, this one selects its interval by year instead of
                 ' by COO.
                 Menu_Fiscal_Exibir_Tela_Com_ECF(Function() New UC_Fiscal_Rel_Arq_MF(New UC_Fiscal_Rel_Arq_MF.Tipo_Geracao With {.Titulo = "Arq. AC 17/04",
@@ -83,19 +76,14 @@ Partial Public Class Menu_Fiscal_Conteudo
                                                                                                                                .Tipo_Intervalo = Enumerador.Fiscal_Intervalo_Geracao_Arquivos.Ano}), Enumerador.Estados.EMITINDO_RZ)
 
 
-            Case Menu_Fiscal_Identificacao_PAF_ECF
+            Case Linha_Clicada Is Menu_Fiscal_Identificacao_PAF_ECF
                 ' No states are passed, so the array is empty and this function always needs the
                 ' printer checks and an idle printer.
-                Await Menu_Fiscal_Executar_Com_ECF(Function() As Tasks.Task
-                                                       Return Tasks.Task.Run(Sub() Classe_Fiscal_Menu_Fiscal.Identificacao_PAF_ECF())
-                                                   End Function)
+                Await Executar_Na_Impressora(AddressOf Classe_Fiscal_Menu_Fiscal.Identificacao_PAF_ECF)
 
 
-            Case Menu_Fiscal_Parametros_Config
-                Await Menu_Fiscal_Executar_Com_ECF(Function() As Tasks.Task
-                                                       Return Tasks.Task.Run(Sub() Classe_Fiscal_Menu_Fiscal.Parametros_Config())
-                                                   End Function,
-                                                   Enumerador.Estados.EMITINDO_LX)
+            Case Linha_Clicada Is Menu_Fiscal_Parametros_Config
+                Await Executar_Na_Impressora(AddressOf Classe_Fiscal_Menu_Fiscal.Parametros_Config, Enumerador.Estados.EMITINDO_LX)
 
         End Select
 
@@ -104,6 +92,20 @@ Partial Public Class Menu_Fiscal_Conteudo
         e.Handled = True
 
     End Sub
+
+    ''' <summary>
+    ''' Runs a function the printer carries out (a reading, a report it prints) under the printer checks
+    ''' (Menu_Fiscal_Executar_Com_ECF); its failure is shown, as the menu's readings do.
+    ''' </summary>
+    Private Async Function Executar_Na_Impressora(Funcao As Action, ParamArray Liberado_Sempre_Para_Estados() As Enumerador.Estados) As Tasks.Task
+        Try
+            ' Task.Run keeps the printer command off the UI thread, and any exception it throws comes back
+            ' through this Await.
+            Await Menu_Fiscal_Executar_Com_ECF(Function() Tasks.Task.Run(Funcao), Liberado_Sempre_Para_Estados)
+        Catch ex As Exception
+            Dialogo_Modal.Mostrar("Menu Fiscal", ex.Message, Nothing, Nothing, Nothing, False, "OK", Tamanhos_Dialogo_Modal.Pequeno)
+        End Try
+    End Function
 
     ''' <summary>
     ''' Overload for screens with a parameterless constructor. No states are passed, so opening
@@ -142,7 +144,7 @@ Partial Public Class Menu_Fiscal_Conteudo
     Private Async Function Menu_Fiscal_Executar_Com_ECF(Executar As Func(Of Tasks.Task), ParamArray Liberado_Sempre_Para_Estados() As Enumerador.Estados) As Tasks.Task
         'Todas as telas devem ser abertas de maneira assíncrona pois realiza comando via ecf.
 
-        Dim liberado As Boolean = If(Liberado_Sempre_Para_Estados Is Nothing OrElse Not Liberado_Sempre_Para_Estados.Contains(Ambiente.Fiscal.Geral.Instancia.Estado), 0, 1)
+        Dim liberado As Boolean = If(Liberado_Sempre_Para_Estados Is Nothing OrElse Not Liberado_Sempre_Para_Estados.Any(Function(E) CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(E)) = Ambiente.Fiscal.Geral.Instancia.Estado), 0, 1)
 
         ' With a connected printer and an allowed state, the function runs even if the printer is
         ' not idle.
@@ -200,7 +202,7 @@ Partial Public Class Menu_Fiscal_Conteudo
     ''' </summary>
     Private Sub Menu_Fiscal_Executar_Com_ECF(Executar As Action, ParamArray Liberado_Sempre_Para_Estados() As Enumerador.Estados)
 
-        Dim liberado As Boolean = If(Liberado_Sempre_Para_Estados Is Nothing OrElse Not Liberado_Sempre_Para_Estados.Contains(Ambiente.Fiscal.Geral.Instancia.Estado), 0, 1)
+        Dim liberado As Boolean = If(Liberado_Sempre_Para_Estados Is Nothing OrElse Not Liberado_Sempre_Para_Estados.Any(Function(E) CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(E)) = Ambiente.Fiscal.Geral.Instancia.Estado), 0, 1)
 
         If (Not Ambiente.Fiscal.Geral.Instancia.Somente_Cadastro) AndAlso liberado Then
             Executar.Invoke()
