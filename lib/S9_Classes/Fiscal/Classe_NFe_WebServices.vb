@@ -14,6 +14,7 @@ Public Class Classe_NFe_WebServices
     Public Shadows Event Gravar_Lista_Concluido(sender As Object, Erro As Exception, Quantidade_Alteracoes As Integer)
 
     Private Shared ReadOnly _Enderecos As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+    Private Shared ReadOnly _Modelos_Lidos As New HashSet(Of String)
 
     Private ReadOnly _UF As String
     Private ReadOnly _Modelo As String
@@ -177,12 +178,27 @@ Public Class Classe_NFe_WebServices
         Return Modelo & "|" & Servico
     End Function
 
-    ''' <summary>The address in use of a service of the model ("" when none was given).</summary>
+    ''' <summary>
+    ''' The address in use of a service of the model ("" when none was given): the first time one of the model is asked
+    ''' for, the addresses written for the current branch's state and issuing mode are read.
+    ''' </summary>
     Public Shared Function Endereco(Modelo As String, Servico As String) As String
         SyncLock _Enderecos
+            If Not _Modelos_Lidos.Contains(Modelo) Then
+                Ler_Enderecos(Modelo)
+                _Modelos_Lidos.Add(Modelo)
+            End If
             Dim URL As String = Nothing
             Return If(_Enderecos.TryGetValue(Chave(Modelo, Servico), URL), URL, "")
         End SyncLock
     End Function
+
+    ''' <summary>Puts in use the addresses written for the model, the current branch's state and its issuing mode (none without a branch).</summary>
+    Private Shared Sub Ler_Enderecos(Modelo As String)
+        Dim Filial = Ambiente.Filial_Atual.Instancia
+        If Filial Is Nothing Then Exit Sub
+        Dim NFCe As Boolean = Modelo = "65"
+        Call New Classe_NFe_WebServices(If(NFCe, Filial.NFCe_Tipo_Emissao, Filial.NFe_Tipo_Emissao), If(NFCe, Identificacao_Documento.NFCe, Identificacao_Documento.NFe)).Atualizar_Enderecos()
+    End Sub
 
 End Class
