@@ -151,6 +151,27 @@ Public Class NFe_Testes
     End Sub
 
     <Fact>
+    Public Sub XML_Da_Nota_Ao_Consumidor_Final_IE_Do_Emitente_Em_Digitos_E_Base_Da_ST_Com_Frete()
+        Dim Nota As New View_Movimento_Resumo_NFe With {.Modelo = "55", .Serie = "1", .Numero = 19, .Tipo_Movimento = "S", .Data_Emissao = New Date(2024, 5, 2)}
+        ' 50.00 with 8% of IPI, 3.00 of freight and 2.00 of accessory expenses shared into it, 40% of MVA.
+        Dim Item As New View_Movimento_Prod_Serv With {.Codigo = "A1", .Quantidade = 1, .Preco_Unitario = 50D, .Frete_Valor = 3D, .Despesa_Acessoria = 2D,
+                                                       .ICMS_CST_CSOSN = "10", .ICMS_Normal_Base = 55D, .ICMS_Normal_Percentual = 18D, .ICMS_Normal_Valor = 9.9D, .IPI_CST = "50"}
+        Dim Classe As New View_Classe_Imposto_Operacao With {.IPI_Percentual = 8D, .ICMS_Calcula_Subst = True, .ICMS_Subst_Percentual_MVA = 40D, .ICMS_Subst_Percentual_ICMS = 18D}
+        Dim Montar = Function(Destinatario As Cli_For) Montar_XML_NFe(Nota, "SP", "12345678000195", "Loja", "110.042.490.114", Destinatario, {Item}, "Venda", "5403",
+                                                                       NFe_Tipo_Emissao.Normal, 1, False, Function(I) New Dados_Fiscais_Item With {.NCM = "96081000", .Classe_Imposto = Classe})
+        Dim N As XNamespace = Namespace_NFe
+        ' A person, no taxpayer, buys as a final consumer.
+        Dim XML = Montar(New Cli_For With {.CPF = "529.982.247-25", .Fisica_Juridica = "F", .Estado = "SP"})
+        Dim Valor = Function(Nome As String) XML.Descendants(N + Nome).First().Value
+        Assert.Equal({"9", "1"}, {Valor("indIEDest"), Valor("indFinal")})
+        Assert.Equal("110042490114", XML.Descendants(N + "emit").Elements(N + "IE").First().Value)
+        Assert.Equal({"82.60", "4.97"}, {Valor("vBCST"), Valor("vICMSST")})
+        ' A taxpayer company does not.
+        XML = Montar(New Cli_For With {.CNPJ = "11.222.333/0001-81", .Fisica_Juridica = "J", .Fisica_Juridica_Tipo = "C", .RG = "110.042.490.114", .Estado = "SP"})
+        Assert.Equal({"1", "0"}, {Valor("indIEDest"), Valor("indFinal")})
+    End Sub
+
+    <Fact>
     Public Sub NFCe_Leva_O_QR_Code_Do_Token_Da_Filial()
         Dim Nota As New View_Movimento_Resumo_NFe With {.Modelo = "65", .Serie = "1", .Numero = 18, .Tipo_Movimento = "S", .Data_Emissao = New Date(2024, 5, 2)}
         Dim Dados As New Dados_Nota With {.Emitente = New Filiais With {.NFCe_Id_Token = "000001", .NFCe_Token = "CSC123"}, .Saida = New Date(2024, 5, 2)}

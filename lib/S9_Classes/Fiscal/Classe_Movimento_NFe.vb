@@ -897,13 +897,14 @@ Public Class Classe_Movimento_NFe
     ''' <summary>
     ''' Builds the XML of a note (layout 4.00, not signed): ide with the access key (written into Nota.Chave_Acesso),
     ''' the exit's date, the destination (inside the state, interstate, abroad), the issuer's city, the program's
-    ''' version, the contingency's start and reason, its finality and, when it refers to another note, that note's key
-    ''' (NFref); the issuer with its address and tax regime; the recipient (CPF or CNPJ) with its address and its ICMS
-    ''' standing (Fisica_Juridica_Tipo; a taxpayer's IE, kept as its RG); one det per item (its own CFOP, else CFOP;
-    ''' value = quantity x unit price, its freight, discount and accessory expenses; NCM, required, and unit of
-    ''' Dados_Itens; the tax groups of the item's CSTs, else of its tax class); the ICMSTot totals; the payments (none,
-    ''' 90, for an adjustment or a return) and, for the NFC-e, its QR code (infNFeSupl) from the branch's CSC token.
-    ''' Dados gives the issuer's branch and the rest (Dados_Nota); an item without NCM is refused, naming it.
+    ''' version, the contingency's start and reason, its finality, the final consumer (the NFC-e's, a recipient who is no
+    ''' taxpayer) and, when it refers to another note, that note's key (NFref); the issuer with its address, IE (digits)
+    ''' and tax regime; the recipient (CPF or CNPJ) with its address and its ICMS standing (Fisica_Juridica_Tipo; a
+    ''' taxpayer's IE, kept as its RG); one det per item (its own CFOP, else CFOP; value = quantity x unit price, its
+    ''' freight, discount and accessory expenses; NCM, required, and unit of Dados_Itens; the tax groups of the item's
+    ''' CSTs, else of its tax class); the ICMSTot totals; the payments (none, 90, for an adjustment or a return) and, for
+    ''' the NFC-e, its QR code (infNFeSupl) from the branch's CSC token. Dados gives the issuer's branch and the rest
+    ''' (Dados_Nota); an item without NCM is refused, naming it.
     ''' </summary>
     Public Shared Function Montar_XML_NFe(Nota As View_Movimento_Resumo_NFe, UF_Emitente As String, CNPJ_Emitente As String, Nome_Emitente As String,
                                           IE_Emitente As String, Destinatario As Cli_For, Itens As IEnumerable(Of View_Movimento_Prod_Serv),
@@ -966,6 +967,12 @@ Public Class Classe_Movimento_NFe
         Dim Filial = Dados.Emitente
         Dim UF_Destino As String = If(Destinatario?.Estado, "").Trim().ToUpperInvariant()
         Dim Destino As String = If(NFCe OrElse UF_Destino = "" OrElse UF_Destino = UF_Emitente.Trim().ToUpperInvariant(), "1", If(UF_Destino = "EX", "3", "2"))
+        ' The recipient's ICMS standing: 1 a taxpayer with its IE, 2 a taxpayer exempt of registration, 9 not a taxpayer
+        ' (always so in the NFC-e), who is a final consumer (indFinal 1), as is the NFC-e's buyer.
+        Dim Empresa As Boolean = Not NFCe AndAlso Destinatario IsNot Nothing AndAlso Destinatario.Fisica_Juridica = "J"
+        Dim IE_Dest As String = Digitos(Destinatario?.RG)
+        Dim Indicador As String = If(Empresa AndAlso Destinatario.Fisica_Juridica_Tipo = "C" AndAlso IE_Dest <> "", "1", If(Empresa AndAlso Destinatario.Fisica_Juridica_Tipo = "I", "2", "9"))
+        Dim Consumidor_Final As Boolean = NFCe OrElse (Destinatario IsNot Nothing AndAlso Indicador = "9")
 
         Dim Ide As New XElement(N + "ide",
             New XElement(N + "cUF", Codigo_UF(UF_Emitente)),
@@ -984,7 +991,7 @@ Public Class Classe_Movimento_NFe
             New XElement(N + "cDV", Chave.Substring(43)),
             New XElement(N + "tpAmb", If(Producao, "1", "2")),
             New XElement(N + "finNFe", If(String.IsNullOrEmpty(Finalidade), "1", Finalidade)),
-            New XElement(N + "indFinal", If(NFCe, "1", "0")),
+            New XElement(N + "indFinal", If(Consumidor_Final, "1", "0")),
             New XElement(N + "indPres", "1"),
             New XElement(N + "procEmi", "0"),
             New XElement(N + "verProc", Ambiente.Sistema.Programa_Iniciado().Version.ToString()))
@@ -1004,7 +1011,7 @@ Public Class Classe_Movimento_NFe
             New XElement(N + "CNPJ", Digitos(CNPJ_Emitente)),
             New XElement(N + "xNome", Nome_Emitente),
             Endereco("enderEmit", Filial.Endereco, Filial.Numero, "", Filial.Bairro, Dados.Municipio_Emitente, Filial.Cidade, UF_Emitente, Filial.CEP, Filial.Telefone),
-            New XElement(N + "IE", If(IE_Emitente, "")),
+            New XElement(N + "IE", Digitos(IE_Emitente)),
             New XElement(N + "CRT", Filial.CRT))
 
         Dim Infnfe As New XElement(N + "infNFe", New XAttribute("Id", "NFe" & Chave), New XAttribute("versao", "4.00"), Ide, Emitente)
@@ -1018,10 +1025,6 @@ Public Class Classe_Movimento_NFe
                 Dest.Add(Endereco("enderDest", Destinatario.Endereco, Destinatario.Numero, Destinatario.Complemento, Destinatario.Bairro, Dados.Municipio_Destinatario,
                                   Destinatario.Cidade, UF_Destino, Destinatario.CEP, Destinatario.Fone_1))
             End If
-            ' 1 a taxpayer with its IE, 2 a taxpayer exempt of registration, 9 not a taxpayer (always so in the NFC-e).
-            Dim Empresa As Boolean = Not NFCe AndAlso Destinatario.Fisica_Juridica = "J"
-            Dim IE_Dest As String = Digitos(Destinatario.RG)
-            Dim Indicador As String = If(Empresa AndAlso Destinatario.Fisica_Juridica_Tipo = "C" AndAlso IE_Dest <> "", "1", If(Empresa AndAlso Destinatario.Fisica_Juridica_Tipo = "I", "2", "9"))
             Dest.Add(New XElement(N + "indIEDest", Indicador), If(Indicador = "1", New XElement(N + "IE", IE_Dest), Nothing))
             Infnfe.Add(Dest)
         End If
@@ -1057,8 +1060,8 @@ Public Class Classe_Movimento_NFe
     ''' <summary>
     ''' The imposto group of an item: ICMS of its CST/CSOSN (the item's, else its tax class's) with the item's origin,
     ''' base, rate and value (deferral of CST 51, Simples credit of CSOSN 101/201/900; the substitution of CST 10, 30,
-    ''' 70, 90 and CSOSN 201 to 203, 900 on the value plus IPI raised by the class's MVA, at the class's rate, less the
-    ''' own ICMS), IPI when the item has its CST (model 55 only), PIS and COFINS of their CST at the class's rates; a
+    ''' 70, 90 and CSOSN 201 to 203, 900 on the value, its freight and accessory expenses plus IPI raised by the class's
+    ''' MVA, at the class's rate, less the own ICMS), IPI when the item has its CST (model 55 only), PIS and COFINS of their CST at the class's rates; a
     ''' tax with no CST is left out. The values are added to Totais.
     ''' </summary>
     Private Shared Function Montar_Impostos_Item(N As XNamespace, Item As View_Movimento_Prod_Serv, Classe As View_Classe_Imposto_Operacao,
@@ -1103,7 +1106,8 @@ Public Class Classe_Movimento_NFe
                 Totais.ICMS += Item.ICMS_Normal_Valor
             End If
             If {"10", "30", "70", "90", "201", "202", "203", "900"}.Contains(CST) AndAlso Classe IsNot Nothing AndAlso Classe.ICMS_Calcula_Subst Then
-                Dim Base_ST As Decimal = Arredondar((Valor + Valor_IPI) * (1D + Classe.ICMS_Subst_Percentual_MVA / 100D))
+                ' The freight and accessory expenses shared into the item join the base, as they do the ICMS's.
+                Dim Base_ST As Decimal = Arredondar((Valor + Item.Frete_Valor + Item.Despesa_Acessoria + Valor_IPI) * (1D + Classe.ICMS_Subst_Percentual_MVA / 100D))
                 Dim Valor_ST As Decimal = Math.Max(0D, Arredondar(Base_ST * Classe.ICMS_Subst_Percentual_ICMS / 100D) - If(Proprio, Item.ICMS_Normal_Valor, 0D))
                 Grupo.Add(New XElement(N + "modBCST", "4"), New XElement(N + "pMVAST", Texto4(Classe.ICMS_Subst_Percentual_MVA)), New XElement(N + "vBCST", Texto2(Base_ST)),
                           New XElement(N + "pICMSST", Texto4(Classe.ICMS_Subst_Percentual_ICMS)), New XElement(N + "vICMSST", Texto2(Valor_ST)))
