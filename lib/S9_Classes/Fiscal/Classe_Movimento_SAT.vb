@@ -243,9 +243,9 @@ Public Class Classe_Movimento_SAT
     End Function
 
     ''' <summary>
-    ''' Cancels the sale's CF-e in the device with its cancellation (Montar_XML_CFe_Cancelamento); cancelled (code 07000)
-    ''' the CF-e is recorded so, with the cancellation the device returned, which its export writes. Any other answer is
-    ''' kept in Retorno_SAT and thrown.
+    ''' Cancels the sale's CF-e in the device with the branch's activation code and its cancellation
+    ''' (Montar_XML_CFe_Cancelamento); cancelled (code 07000) the CF-e is recorded so, with the cancellation the device
+    ''' returned, which its export writes. Any other answer is kept in Retorno_SAT and thrown.
     ''' </summary>
     Public Sub Cancelar()
         Mensagem = "Cancelando o CF-e"
@@ -255,7 +255,9 @@ Public Class Classe_Movimento_SAT
         Dim Filial = Ambiente.Filial_Atual.Instancia
         Dim XML = Montar_XML_CFe_Cancelamento(CFe.Chave_Acesso, Ambiente.SAT.CNPJ_Desenvolvedor, CStr(Filial.SAT_Assinatura), Ambiente.Caixa_Atual.Codigo,
                                               Controlador_Movimento.Linha.NFCE_Cupom_Documento_Cliente)
-        Dim Resposta = New Dispositivo_SAT().Cancelar_Ultima_Venda("CFe" & CFe.Chave_Acesso, XML)
+        Dim Dispositivo As New Dispositivo_SAT
+        If Dispositivo.Controlador_Parametros_SAT Is Nothing Then Throw New InvalidOperationException("O SAT não foi configurado nesta filial.")
+        Dim Resposta = Dispositivo.Cancelar_Ultima_Venda(Dispositivo.Controlador_Parametros_SAT.Codigo_Ativacao, "CFe" & CFe.Chave_Acesso, XML)
         Dim Valor = Campo_Resposta(Resposta)
         ' 07000: CF-e cancelled.
         Retorno_SAT = New Retorno With {.Codigo = Valor(1), .Mensagem = Valor(3), .houveErro = Valor(1) <> "07000"}

@@ -38,8 +38,8 @@ Public Class Dispositivo_SAT
         Throw New InvalidOperationException(SEM_SAT)
     End Function
 
-    ''' <summary>Cancels the last CF-e (its access key) with the cancellation XML; returns the device's answer.</summary>
-    Public Function Cancelar_Ultima_Venda(Chave As String, XML_Cancelamento As String) As String
+    ''' <summary>Cancels the last CF-e (its access key) with the activation code and the cancellation XML; returns the device's answer.</summary>
+    Public Function Cancelar_Ultima_Venda(Codigo_Ativacao As String, Chave As String, XML_Cancelamento As String) As String
         Throw New InvalidOperationException(SEM_SAT)
     End Function
 
