@@ -1,4 +1,5 @@
 Imports System.Xml.Linq
+Imports S9_Ambiente.Enumerador.Movimento.NFe
 Imports S9_Classe_Dados
 Imports S9_Classes
 Imports Xunit
@@ -18,6 +19,23 @@ Public Class NFe_Destinadas_Testes
         Assert.Equal({"12345678000195", "FORNECEDOR"}, {Nota.ID_Terceiro, Nota.Nome_Terceiro})
         Assert.Equal(150.25D, Nota.Valor_Final)
         Assert.Equal(#2024-03-05#, Nota.Data_Emissao_ISTR.Value.Date)
+    End Sub
+
+    ''' <summary>
+    ''' A note received may be manifested (the received notes screen sends none for Nao_Conhecida_ou_Nao_Realizada or
+    ''' Desconhecimento) and, once its awareness is registered, downloaded (only Nao_Conhecida_ou_Nao_Realizada is).
+    ''' </summary>
+    <Fact>
+    Public Sub Nota_Recebida_Pode_Ser_Manifestada_E_Depois_Baixada()
+        Dim Codigo = Function(Situacao As Situacao_Manifestacao_Consulta) CInt(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Situacao))
+        Dim Sem_Envio = {Codigo(Situacao_Manifestacao_Consulta.Nao_Conhecida_ou_Nao_Realizada), Codigo(Situacao_Manifestacao_Consulta.Desconhecimento)}
+        Assert.DoesNotContain(CInt(Classe_NFe_Destinadas_Notas.Sem_Manifestacao), Sem_Envio)
+        Dim Ciencia = Classe_NFe_Destinadas_Notas_Eventos.Situacoes_Manifestacao(Tipo_Evento.Manifestacao_Ciencia_da_Operacao)
+        Assert.Equal(Codigo(Situacao_Manifestacao_Consulta.Nao_Conhecida_ou_Nao_Realizada), Codigo(Ciencia))
+        ' Each manifestation leaves the note in a situation of its own, none the received one.
+        Dim Situacoes = Classe_NFe_Destinadas_Notas_Eventos.Eventos_Manifestacao.Keys.Select(Function(E) Codigo(Classe_NFe_Destinadas_Notas_Eventos.Situacoes_Manifestacao(E))).ToList()
+        Assert.Equal(4, Situacoes.Distinct().Count())
+        Assert.DoesNotContain(CInt(Classe_NFe_Destinadas_Notas.Sem_Manifestacao), Situacoes)
     End Sub
 
     ''' <summary>The NF-e export's "Recebidas" writes the downloaded received notes within its filters, as they came.</summary>

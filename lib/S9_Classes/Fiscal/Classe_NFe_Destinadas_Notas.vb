@@ -17,6 +17,9 @@ Imports S9_Classe_Dados
 Public Class Classe_NFe_Destinadas_Notas
     Inherits S9Classe_Dados(Of NFe_Destinadas_Notas)
 
+    ''' <summary>The situation of the manifestation of a note received (none yet).</summary>
+    Public Const Sem_Manifestacao As String = "0"
+
     Public Sub New()
         MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
     End Sub
@@ -87,7 +90,7 @@ Public Class Classe_NFe_Destinadas_Notas
                 If String.IsNullOrEmpty(Chave) Then Continue For
                 Dim Nota = Contexto.Set(Of NFe_Destinadas_Notas)().FirstOrDefault(Function(D) D.Chave_NFe = Chave)
                 If Nota Is Nothing Then
-                    Nota = New NFe_Destinadas_Notas With {.Chave_NFe = Chave, .Codigo_Situacao_Manifestacao = "0"}
+                    Nota = New NFe_Destinadas_Notas With {.Chave_NFe = Chave, .Codigo_Situacao_Manifestacao = Sem_Manifestacao}
                     Contexto.Set(Of NFe_Destinadas_Notas)().Add(Nota)
                 End If
                 Preencher_Emitente(Nota, XML)
@@ -198,8 +201,8 @@ Public Class Classe_NFe_Destinadas_Notas
 
     ''' <summary>
     ''' Sends the manifestation event built for the current note (Controlador_Eventos.Linha.Xml_Evento) to the SEFAZ and
-    ''' keeps its answer (Xml_Retorno); registered (cStat 135 or 136) the event is written. Returns what the SEFAZ
-    ''' answered, or why it could not be reached.
+    ''' keeps its answer (Xml_Retorno); registered (cStat 135 or 136) the event is written and the note takes the
+    ''' situation of its kind (Situacoes_Manifestacao). Returns what the SEFAZ answered, or why it could not be reached.
     ''' </summary>
     Public Async Function Enviar_Manifestacao() As Task(Of String)
         Dim Evento = Controlador_Eventos.Linha
@@ -214,7 +217,11 @@ Public Class Classe_NFe_Destinadas_Notas
         End Try
         Evento.Xml_Retorno = Resposta.XML
         If Not Resposta.Registrado Then Return "A SEFAZ não registrou a manifestação: " & Resposta.Valor("cStat") & " - " & Resposta.Valor("xMotivo")
-        Await Task.Run(Sub() Controlador_Eventos.Gravar_Linha())
+        Linha.Codigo_Situacao_Manifestacao = CInt(Classe_NFe_Destinadas_Notas_Eventos.Situacoes_Manifestacao(Controlador_Eventos.Evento_Manifestacao_Destinatario)).ToString()
+        Await Task.Run(Sub()
+                           Controlador_Eventos.Gravar_Linha()
+                           Gravar_Linha()
+                       End Sub)
         Return "Manifestação registrada: " & Resposta.Valor("xMotivo")
     End Function
 

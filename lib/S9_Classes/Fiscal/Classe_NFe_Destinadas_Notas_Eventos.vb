@@ -23,4 +23,11 @@ Public Class Classe_NFe_Destinadas_Notas_Eventos
         {Tipo_Evento.Confirmacao_da_Operacao, "Confirmacao da Operacao"}, {Tipo_Evento.Manifestacao_Ciencia_da_Operacao, "Ciencia da Operacao"},
         {Tipo_Evento.Desconhecimento_da_Operacao, "Desconhecimento da Operacao"}, {Tipo_Evento.Operacao_nao_Realizada, "Operacao nao Realizada"}}
 
+    ''' <summary>The situation a note's manifestation takes once the event of each kind is registered.</summary>
+    Public Shared ReadOnly Property Situacoes_Manifestacao As New Dictionary(Of Tipo_Evento, Situacao_Manifestacao_Consulta) From {
+        {Tipo_Evento.Confirmacao_da_Operacao, Situacao_Manifestacao_Consulta.Confirmação_da_Operação},
+        {Tipo_Evento.Manifestacao_Ciencia_da_Operacao, Situacao_Manifestacao_Consulta.Nao_Conhecida_ou_Nao_Realizada},
+        {Tipo_Evento.Desconhecimento_da_Operacao, Situacao_Manifestacao_Consulta.Desconhecimento},
+        {Tipo_Evento.Operacao_nao_Realizada, Situacao_Manifestacao_Consulta.Operação_não_Realizada}}
+
 End Class
