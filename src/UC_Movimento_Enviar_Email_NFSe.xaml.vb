@@ -408,7 +408,9 @@ Public Class UC_Movimento_Enviar_Email_NFSe
         ' the screen is hidden.
         If Controlador.Classe_Email_Sync Is Nothing Then
 
-            exibir_modulo_excecao("Configuração de e-mail não encontrado", "Modulo_Movimento_Email;Enviar_Varios_Emails;", 0)
+            _Mensagem_Erro = "Configuração de e-mail não encontrado"
+            exibir_modulo_excecao(_Mensagem_Erro, "Modulo_Movimento_Email;Enviar_Varios_Emails;", 0)
+            Me.Tela_Em_Si.IsEnabled = True
 
             S9_Funcoes.Dialogo.Exibir(_Container_Raiz, Me.Tela_Em_Si, "Aviso", _Mensagem_Erro)
 
@@ -433,6 +435,15 @@ Public Class UC_Movimento_Enviar_Email_NFSe
 
             ' Envia mensagem na tela
             Controlador.Controlador_NFSe.Mensagem_Final = "Enviando e-mail"
+
+            ' The e-mail goes to the addresses gathered through the server settings chosen; a failure is shown below.
+            Try
+                Await Controlador.Enviar_Email(Controlador.Classe_Email_Sync, Emails_Enviar)
+                Retorno = True
+                Controlador.Controlador_NFSe.Mensagem_Final = "E-mail enviado."
+            Catch ex As Exception
+                _Mensagem_Erro = ex.Message
+            End Try
 
         End If
 

@@ -64,6 +64,27 @@ Public Class Classe_Movimento_Envio_Email_NFSe
         End Get
     End Property
 
+    ''' <summary>
+    ''' Sends the note's e-mail to each address through the server settings given (Classe_Email_Sync), off the screen's
+    ''' thread: the layout's subject, header and footer (the default NFS-e layout when none is chosen) with the note's
+    ''' number, verification code and address at the city's portal. A failure is thrown.
+    ''' </summary>
+    Public Function Enviar_Email(Config As Configuracoes_Email, Destinos As IEnumerable(Of String)) As Threading.Tasks.Task
+        Dim Nota = _Controlador_NFSe.Item_Selecionado
+        Dim Enderecos = Destinos.ToList()
+        Dim Ordem_Layout = Ordem_Configuracao_Email_Layout
+        Return Threading.Tasks.Task.Run(Sub()
+                                            Dim Layout As Configuracoes_Email_Layout
+                                            Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+                                                Layout = Classe_Configuracoes_Email_Layout.Layout_Ou_Padrao(Contexto, Ordem_Layout, Tipo_Layout_Email)
+                                            End Using
+                                            Dim Documento As String = "NFS-e nº " & Nota.Numero_NFSe
+                                            Classe_Configuracoes_Email.Enviar_Texto(Config, Enderecos, If(Layout Is Nothing OrElse String.IsNullOrEmpty(Layout.Assunto), Documento, Layout.Assunto),
+                                                                                     Classe_Configuracoes_Email_Layout.Texto_Com_Layout(Layout, Documento & vbCrLf & "Código de verificação: " & Nota.Codigo_Verificacao &
+                                                                                                                                        If(String.IsNullOrEmpty(Nota.Link), "", vbCrLf & Nota.Link)))
+                                        End Sub)
+    End Function
+
     ''' <summary>Adds the contacts with an e-mail (those not yet there) to the contacts the e-mail goes to.</summary>
     Public Sub Adiciona_Itens(Contatos As IEnumerable(Of Cli_For_Contatos))
         For Each Contato In Contatos
