@@ -39,29 +39,37 @@ Partial Public Class Tela_NFe_Complementar_Enviar_Varias
         ' stands.
         Call Gravar_Log_V2("Exportou XML para NFe Complementar de Sequência " & DirectCast(Controlador, Classe_Movimento_NFe).Item_Selecionado.Sequencia & ". Chave de acesso " & DirectCast(Controlador, Classe_Movimento_NFe).Item_Selecionado.Chave_Acesso)
 
-        Await DirectCast(Controlador, Classe_Movimento_NFe).Encontra_Movimento_Selecionado()
+        Try
+            Await DirectCast(Controlador, Classe_Movimento_NFe).Encontra_Movimento_Selecionado()
 
-        Call DirectCast(Controlador, Classe_Movimento_NFe).Exporta_XML(Enumerador.Movimento.NFe.Tipo_XML.Suporte)
+            Call DirectCast(Controlador, Classe_Movimento_NFe).Exporta_XML(Enumerador.Movimento.NFe.Tipo_XML.Suporte)
+        Catch ex As Exception
+            Call Exibir_Dialogo("Atenção", ex.Message, Nothing, False)
+        End Try
     End Sub
 
     Private Async Sub B_Distribuicao_Click(ByVal sender As Object, ByVal e As RoutedEventArgs)
         Dim Botao As JaltaRioButton = DirectCast(e.OriginalSource, JaltaRioButton)
 
         ' The button caption picks the XML type. Any caption other than "Cancelamento" exports the
-        ' normal distribution XML.
-        If Botao.Content = "Cancelamento" Then
-            ' The selected movement is looked up before logging, so the log reads Item_Selecionado
-            ' after the lookup. The support export logs before its lookup.
-            Await DirectCast(Controlador, Classe_Movimento_NFe).Encontra_Movimento_Selecionado()
+        ' normal distribution XML. A failure (a note not authorised, not cancelled) is shown.
+        Try
+            If Botao.Content = "Cancelamento" Then
+                ' The selected movement is looked up before logging, so the log reads Item_Selecionado
+                ' after the lookup. The support export logs before its lookup.
+                Await DirectCast(Controlador, Classe_Movimento_NFe).Encontra_Movimento_Selecionado()
 
-            Call Gravar_Log_V2("Exportou XML de Distribuição de cancelamento da Sequência " & DirectCast(Controlador, Classe_Movimento_NFe).Item_Selecionado.Sequencia & ". Chave de acesso " & DirectCast(Controlador, Classe_Movimento_NFe).Item_Selecionado.Chave_Acesso)
-            Call DirectCast(Controlador, Classe_Movimento_NFe).Exporta_XML(Enumerador.Movimento.NFe.Tipo_XML.Distribuicao_Cancelamento)
-        Else
-            Await DirectCast(Controlador, Classe_Movimento_NFe).Encontra_Movimento_Selecionado()
+                Call Gravar_Log_V2("Exportou XML de Distribuição de cancelamento da Sequência " & DirectCast(Controlador, Classe_Movimento_NFe).Item_Selecionado.Sequencia & ". Chave de acesso " & DirectCast(Controlador, Classe_Movimento_NFe).Item_Selecionado.Chave_Acesso)
+                Call DirectCast(Controlador, Classe_Movimento_NFe).Exporta_XML(Enumerador.Movimento.NFe.Tipo_XML.Distribuicao_Cancelamento)
+            Else
+                Await DirectCast(Controlador, Classe_Movimento_NFe).Encontra_Movimento_Selecionado()
 
-            Call Gravar_Log_V2("Exportou XML de Distribuição da Sequência " & DirectCast(Controlador, Classe_Movimento_NFe).Item_Selecionado.Sequencia & ". Chave de acesso " & DirectCast(Controlador, Classe_Movimento_NFe).Item_Selecionado.Chave_Acesso)
-            Call DirectCast(Controlador, Classe_Movimento_NFe).Exporta_XML(Enumerador.Movimento.NFe.Tipo_XML.Distribuicao)
-        End If
+                Call Gravar_Log_V2("Exportou XML de Distribuição da Sequência " & DirectCast(Controlador, Classe_Movimento_NFe).Item_Selecionado.Sequencia & ". Chave de acesso " & DirectCast(Controlador, Classe_Movimento_NFe).Item_Selecionado.Chave_Acesso)
+                Call DirectCast(Controlador, Classe_Movimento_NFe).Exporta_XML(Enumerador.Movimento.NFe.Tipo_XML.Distribuicao)
+            End If
+        Catch ex As Exception
+            Call Exibir_Dialogo("Atenção", ex.Message, Nothing, False)
+        End Try
     End Sub
 
 

@@ -323,7 +323,14 @@ Public Class Tela_NFe_Complementar_Enviar_Varias
     End Sub
 
     Private Async Sub B_Cancelar_Click(sender As Object, e As RoutedEventArgs) Handles B_Cancelar.Click
-
+        Try
+            ' The note's movement is read and the cancellation screen works on its events, as the movement screen's does.
+            Dim Eventos = Await Controlador.Preparar_Cancelamento()
+            _UC_Cancelar_NFe = New Tela_Cancelar_NFe(Controlador.Controlador_Movimento, Tela_Raiz, Tela_em_Si, Eventos.Tipo_Evento)
+            Modulo_Animacoes.Exibir_Tela(_UC_Cancelar_NFe, Tela_Raiz, Tela_em_Si, True, 300, 0, True, Sub() Eventos.Encontra_NFe(Identificacao_Documento.NFe), Nothing, True, Nothing)
+        Catch ex As Exception
+            Exibir_Dialogo("Atenção", ex.Message, B_Cancelar)
+        End Try
     End Sub
 
     Private Sub _UC_Consulta_NFe_Fechou_Tela() Handles _UC_Consulta_NFe.Fechou_Tela

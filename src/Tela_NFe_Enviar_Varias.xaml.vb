@@ -624,14 +624,8 @@ Public Class Tela_NFe_Enviar_Varias
     ''' </summary>
     Private Async Sub B_Cancelar_Click(sender As Object, e As RoutedEventArgs) Handles B_Cancelar.Click
         Try
-            If Controlador.Item_Selecionado Is Nothing OrElse String.IsNullOrEmpty(Controlador.Item_Selecionado.Protocolo_Autorizacao) Then
-                Throw New Exception("Selecione uma NF-e autorizada para cancelar.")
-            End If
             ' The note's movement is read and the cancellation screen works on its events, as the movement screen's does.
-            Await Controlador.Encontra_Movimento_Selecionado()
-            Dim Eventos = Controlador.Controlador_Movimento.Controlador_Documentos_Fiscais.Controlador_NFe_Eventos
-            Eventos.Tipo_Evento = S9_Ambiente.Enumerador.Movimento.NFe.Tipo_Evento.Cancelamento
-            Eventos.Controlador_Movimento = Controlador.Controlador_Movimento
+            Dim Eventos = Await Controlador.Preparar_Cancelamento()
             _UC_Cancelar_NFe = New Tela_Cancelar_NFe(Controlador.Controlador_Movimento, Tela_Raiz, Tela_em_Si, Eventos.Tipo_Evento)
             S9_Funcoes.Modulo_Animacoes.Exibir_Tela(_UC_Cancelar_NFe, Tela_Raiz, Tela_em_Si, True, 300, 0, True, Sub() Eventos.Encontra_NFe(Identificacao_Documento.NFe), Nothing, True, Nothing)
         Catch ex As Exception

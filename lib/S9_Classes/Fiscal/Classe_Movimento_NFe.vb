@@ -318,6 +318,21 @@ Public Class Classe_Movimento_NFe
                         End Sub)
     End Function
 
+    ''' <summary>
+    ''' Reads the movement of the selected authorised note and readies the cancellation of its NF-e, as the movement
+    ''' screen does: the events of the movement's note (Controlador_NFe_Eventos), which the cancellation screen works on.
+    ''' </summary>
+    Public Async Function Preparar_Cancelamento() As Task(Of Classe_NFe_Eventos)
+        If Item_Selecionado Is Nothing OrElse String.IsNullOrEmpty(Item_Selecionado.Protocolo_Autorizacao) Then
+            Throw New InvalidOperationException("Selecione uma NF-e autorizada para cancelar.")
+        End If
+        Await Encontra_Movimento_Selecionado()
+        Dim Eventos = Controlador_Movimento.Controlador_Documentos_Fiscais.Controlador_NFe_Eventos
+        Eventos.Tipo_Evento = Tipo_Evento.Cancelamento
+        Eventos.Controlador_Movimento = Controlador_Movimento
+        Return Eventos
+    End Function
+
     ''' <summary>The movement of a note (an entry's or an exit's), read with its items and operation.</summary>
     Private Function Ler_Movimento(Nota As View_Movimento_Resumo_NFe) As Classe_Movimento
         Dim Entrada As Boolean = If(String.IsNullOrEmpty(Nota.Tipo_Movimento), _Tipo_Movimento = Tipo_Movimento.Entrada, Nota.Tipo_Movimento = "E")
