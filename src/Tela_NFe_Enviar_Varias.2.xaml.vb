@@ -19,9 +19,8 @@ Partial Public Class Tela_NFe_Enviar_Varias
         ' fails.
         Gravar_Log_V2("Exportou XML para NFe de Sequência " & Controlador.Item_Selecionado.Sequencia & ". Chave de acesso " & Controlador.Item_Selecionado.Chave_Acesso)
 
-        ' Awaited so Exporta_XML only runs after the selected movement has been located.
-        Await Controlador.Encontra_Movimento_Selecionado()
-        Controlador.Exporta_XML(Movimento.NFe.Tipo_XML.Distribuicao)
+        ' The selected note's distribution XML, as the Distribuição export writes it.
+        B_Distribuicao_Click(sender, e)
     End Sub
 
 End Class

@@ -163,15 +163,26 @@ Public Class Tela_NFe_Enviar_Varias
     ''' Metodo que exporta o XML para uso do suporte
     ''' </summary>
     Private Async Sub Exporta_XML_Suporte()
+        If Exportar_XML_Selecionada(S9_Ambiente.Enumerador.Movimento.NFe.Tipo_XML.Suporte) Then
+            Gravar_Log_V2("Exportou XML para suporte da NF-e de sequência " & Controlador.Item_Selecionado.Sequencia)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Writes the XML (Tipo) of the selected note into the folder the user picks and says so; False when nothing was
+    ''' written (what stopped it is shown).
+    ''' </summary>
+    Private Function Exportar_XML_Selecionada(Tipo As S9_Ambiente.Enumerador.Movimento.NFe.Tipo_XML) As Boolean
         Try
             If Controlador.Item_Selecionado Is Nothing Then Throw New Exception("Selecione uma NF-e para exportar.")
-            If Controlador.Exporta_XML(S9_Ambiente.Enumerador.Movimento.NFe.Tipo_XML.Suporte) = "" Then Exit Sub
-            Gravar_Log_V2("Exportou XML para suporte da NF-e de sequência " & Controlador.Item_Selecionado.Sequencia)
+            If Controlador.Exporta_XML(Tipo) = "" Then Return False
             Exibir_Dialogo("Atenção", "Arquivo exportado.", B_Enviar)
+            Return True
         Catch ex As Exception
             Exibir_Dialogo("Atenção", ex.Message, B_Enviar)
+            Return False
         End Try
-    End Sub
+    End Function
 
     Public Overloads Sub Exibir_Dialogo(ByVal Titulo As String, ByVal Mensagem As String, Optional ByVal Retorno_Foco As UIElement = Nothing, Optional ByVal Dialogo_Erro As Boolean = False)
 
@@ -735,6 +746,8 @@ Public Class Tela_NFe_Enviar_Varias
 
 
     Private Async Sub B_Distribuicao_Click(sender As Object, e As RoutedEventArgs)
+        ' The selected note with its protocol (nfeProc), as the movement screen's distribution export writes it.
+        Exportar_XML_Selecionada(S9_Ambiente.Enumerador.Movimento.NFe.Tipo_XML.XML_Distribuicao)
     End Sub
 
     Private Sub Menu_Opcoes_NFe_Click(sender As Object, e As RoutedEventArgs)
@@ -942,6 +955,15 @@ Public Class Tela_NFe_Enviar_Varias
     End Sub
 
     Private Async Sub B_Volumes_Click(sender As Object, e As RoutedEventArgs) Handles B_Volumes.Click
+        ' The volumes of the selected note's movement, as the movement screen's Volumes edits them.
+        Try
+            Await Controlador.Encontra_Movimento_Selecionado()
+            Dim Tela As New UC_Endereco_Entrega_Volumes With {.Controlador_Movimento_Entrega = Controlador.Controlador_Movimento.Controlador_Movimento_Entrega}
+            AddHandler Tela.Fechou, Sub() B_Volumes.Focus()
+            S9_Funcoes.Modulo_Animacoes.Exibir_Tela(Tela, Tela_Raiz, Tela_em_Si, True, 300, 0, True, Nothing, Nothing, True, Tela.B_Voltar)
+        Catch ex As Exception
+            Exibir_Dialogo("Atenção", ex.Message, B_Volumes)
+        End Try
     End Sub
 
     ''' <summary>
