@@ -299,4 +299,36 @@ Public Class Recebimento_Pagamento_Testes
         Assert.Equal(Classe_Financeiro_Contas_Filtros_v2.Codigo(Bancario_Credito_Debito), Bancario.Credito_Debito)
     End Sub
 
+    ''' <summary>
+    ''' Accounts paid in new installments are renegotiated: the installments are of the person of the accounts paid (the
+    ''' settlement names none) and make one group with them, the first installment's; a cheque of the settlement does not.
+    ''' </summary>
+    <Fact>
+    Public Sub Baixa_Em_Parcelas_Grava_As_Parcelas_Do_Fornecedor_Das_Contas_E_As_Agrupa_Com_Elas()
+        Dim Codigo As Func(Of [Enum], String) = Function(E) Classe_Financeiro_Contas_Filtros_v2.Codigo(E)
+        Dim Pagas = {New Financeiro_Contas With {.Ordem = 4, .Ordem_Cli_For = 7, .Valor_Total = 200D}, New Financeiro_Contas With {.Ordem = 5, .Ordem_Cli_For = 7, .Valor_Total = 100D}}
+        Dim Baixa As New Classe_Formas_Recebimento_Pagamento_v2(Pagar_Receber.Pagar, Tela_De_Origem.Contas_A_Pagar)
+        Baixa.Insere_Conta_Forma_Pagamento(Pagas)
+        Baixa.Controlador_Cheques.Lista_Formas_Contas.Add(New Financeiro_Formas_Recebimento_Pagamento_Contas_v2 With {.Tipo = Codigo(Tipos_Conta.Cheque_Pre), .Valor = 50D})
+        For Each Vencimento In {#6/10/2026#, #7/10/2026#}
+            Baixa.Controlador_Parcelamento.Lista_Formas_Contas.Add(New Financeiro_Formas_Recebimento_Pagamento_Contas_v2 With {.Tipo = Codigo(Tipos_Conta.Carteira), .Valor = 125D, .Data_Vencimento = Vencimento})
+        Next
+        Baixa.Confirmar_Recebimento(True)
+
+        Using Servidor As New Sem_Servidor, Contexto As New S9DbContext(Sem_Servidor.Conexao)
+            Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Add(Baixa.Linha)
+            Contexto.SaveChanges()
+            Dim Novas = Baixa.Adicionar_Formas_Contas(Contexto, "Renegociação", 1, 3, 0, 0, #5/4/2026#, Tela_De_Origem.Contas_A_Pagar)
+            Contexto.SaveChanges()
+            Classe_Financeiro_Contas_Manutencao_v2.Agrupar_Renegociacao(Pagas, Novas)
+
+            Assert.Equal(7, Baixa.Linha.Ordem_Cli_For)
+            Assert.All(Novas, Sub(C) Assert.Equal(7, C.Ordem_Cli_For))
+            Dim Parcelas = Novas.Skip(1).ToList()
+            Assert.Equal({125D, 125D}, Parcelas.Select(Function(C) C.Valor_Total))
+            Assert.All(Pagas.Concat(Parcelas), Sub(C) Assert.Equal(Parcelas(0).Ordem, C.Ordem_Renegociado_Agrupado))
+            Assert.Null(Novas(0).Ordem_Renegociado_Agrupado)
+        End Using
+    End Sub
+
 End Class

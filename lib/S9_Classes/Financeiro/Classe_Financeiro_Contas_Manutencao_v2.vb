@@ -91,7 +91,8 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
     ''' interest, fine, discount and what was paid of it (settled when paid in full; when paid in part, settled for
     ''' that part with a new open account of the rest, related to it), the settlement with its cheques, card slips
     ''' and installments, the new open accounts those make (described by the settlement's Descricao_Contas and
-    ''' credited to its sellers when it has them) and what it takes and gives besides (Gravar_Lancamentos: credit used,
+    ''' credited to its sellers when it has them; its installments renegotiate the accounts settled, Agrupar_Renegociacao) and
+    ''' what it takes and gives besides (Gravar_Lancamentos: credit used,
     ''' change kept as credit, tab and bank amounts). The accounts settled keep the settlement's Ordem
     ''' (Ordem_Formas_Recebimento_Pagamento), the accounts and entries it made keep it as their origin. Abrir_Modal_Senha is the screen's concern (the
     ''' password is asked before calling). True when something was settled.
@@ -156,8 +157,9 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
                 Next
                 Repassar_Cheques_E_Lancamentos(Formas, Contas, Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)(), Registro.Ordem, Primeira.Ordem_Cli_For, Data)
 
-                For Each Conta In Formas.Adicionar_Formas_Contas(Contexto, Primeira.Descricao, Primeira.Ordem_Filial, Primeira.Ordem_Plano_Contas3,
-                                                                 Primeira.Ordem_Vendedor1, Primeira.Ordem_Vendedor2, Data, Tela_Origem)
+                Dim Novas = Formas.Adicionar_Formas_Contas(Contexto, Primeira.Descricao, Primeira.Ordem_Filial, Primeira.Ordem_Plano_Contas3,
+                                                           Primeira.Ordem_Vendedor1, Primeira.Ordem_Vendedor2, Data, Tela_Origem)
+                For Each Conta In Novas
                     Conta.Ordem_Financeiro_Relacao = Primeira.Ordem
                 Next
                 Dim Conta_Paga = Formas.Controlador_Conta_Paga_Cartao.Gerar_Conta(Primeira.Ordem_Filial, Registro.Ordem_Caixa, Data, Tela_Origem)
@@ -166,11 +168,28 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
                     Contas.Add(Conta_Paga)
                 End If
                 Contexto.SaveChanges()
+                Agrupar_Renegociacao(Liquidadas, Novas)
+                Contexto.SaveChanges()
                 Transacao.Commit()
             End Using
         End Using
         Return True
     End Function
+
+    ''' <summary>
+    ''' A settlement paid in new installments renegotiates the accounts it settled (Liquidadas): once its new accounts
+    ''' (Novas) are written, its installments among them (neither cheques nor card slips) and the accounts settled make one
+    ''' group, of the first installment's Ordem (Ordem_Renegociado_Agrupado), as the searches' "Somente Renegociados", the
+    ''' link screens and the protest withdrawal read it. Nothing when it made no installment.
+    ''' </summary>
+    Public Shared Sub Agrupar_Renegociacao(Liquidadas As IEnumerable(Of Financeiro_Contas), Novas As IEnumerable(Of Financeiro_Contas))
+        Dim Cheques_Cartoes = Classe_Financeiro_Contas_Filtros_v2.Codigos_Cheque().Concat(Classe_Financeiro_Contas_Filtros_v2.Codigos_Cartao()).ToList()
+        Dim Parcelas = Novas.Where(Function(C) Not Cheques_Cartoes.Contains(C.Tipo)).ToList()
+        If Parcelas.Count = 0 Then Exit Sub
+        For Each Conta In Liquidadas.Concat(Parcelas)
+            Conta.Ordem_Renegociado_Agrupado = Parcelas(0).Ordem
+        Next
+    End Sub
 
     ''' <summary>
     ''' What a settlement takes in besides its forms: the customers' cheques passed on (Lista_Cheques_Cliente) leave as

@@ -609,7 +609,8 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
 
 #Region "Confirmação"
     ''' <summary>
-    ''' Checks the settlement and closes its figures in Linha. With Validar: a register is needed for cash, the
+    ''' Checks the settlement and closes its figures in Linha, of the person chosen (else of the first account's, whose
+    ''' person the accounts it makes take). With Validar: a register is needed for cash, the
     ''' limits of interest, fine and discount hold, less than the total only where partial receipts are allowed
     ''' (payments always), more than the total only as change from cash or where the screen allows it.
     ''' </summary>
@@ -635,6 +636,9 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
         _Linha.Ordem_Caixa = CInt(Val(If(Detalhe_Caixa.Valor_Salvar, 0)))
         If Ambiente.Usuario_Atual.Instancia IsNot Nothing Then _Linha.Ordem_Usuario_Caixa = CInt(Ambiente.Usuario_Atual.Instancia.Ordem)
         _Linha.Ordem_Cli_For = CInt(Val(If(Detalhe_Cli_For.Valor_Salvar, _Linha.Ordem_Cli_For)))
+        If _Linha.Ordem_Cli_For = 0 AndAlso _Lista_Informacoes_Contas IsNot Nothing Then
+            _Linha.Ordem_Cli_For = _Lista_Informacoes_Contas.Select(Function(C) C.Ordem_Cli_For).FirstOrDefault(Function(O) O <> 0)
+        End If
         _Linha.Data = _Data_Recebimento_Pagamento
         _Linha.Juros = _Juros
         _Linha.Multa = _Multa
