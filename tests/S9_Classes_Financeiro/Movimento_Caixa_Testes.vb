@@ -67,4 +67,27 @@ Public Class Movimento_Caixa_Testes
         Assert.Equal(-1, JaltaRio_Funcoes.Ex_Enumeradores.Ler_Adicional(Credito_Debito.Debito))
     End Sub
 
+    ''' <summary>
+    ''' Cheques deposited from the register are deposited in the bank account, each with its bank entry, the credit of its
+    ''' value, as the return of deposited cheques and the consolidation read them.
+    ''' </summary>
+    <Fact>
+    Public Sub Cheques_Depositados_Ficam_Depositados_Com_O_Credito_Na_Conta_Bancaria()
+        Dim Cheques = {New Financeiro_Contas With {.Ordem = 8, .Ordem_Cli_For = 5, .Cheque_Numero = "101", .Valor_Total = 150D},
+                       New Financeiro_Contas With {.Ordem = 9, .Ordem_Cli_For = 6, .Cheque_Numero = "102", .Valor_Total = 250D}}
+        Using Servidor As New Sem_Servidor, Contexto As New S9DbContext(Sem_Servidor.Conexao)
+            For Each Cheque In Cheques
+                Classe_Caixa_Movimento_v2.Controlador_Aba_Contas.Depositar(Contexto, Cheque, 1, 2, #5/4/2026#, "")
+            Next
+            Dim Lancamentos = Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)().Local.ToList()
+
+            Assert.All(Cheques, Sub(C) Assert.Equal({Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Depositada), "1"}, {C.Situacao, C.Ordem_Conta_Bancaria.ToString()}))
+            Assert.Equal(Lancamentos.Select(Function(L) L.Ordem), Cheques.Select(Function(C) C.Ordem_Lancamento_Bancario))
+            Assert.Equal({150D, 250D}, Lancamentos.Select(Function(L) L.Valor))
+            Assert.Equal({"101", "102"}, Lancamentos.Select(Function(L) L.Numero_Documento))
+            Assert.All(Lancamentos, Sub(L) Assert.Equal({1, 2}, {L.Ordem_Conta_Bancaria, L.Ordem_Filial}))
+            Assert.All(Lancamentos, Sub(L) Assert.Equal(Classe_Financeiro_Contas_Filtros_v2.Codigo(Credito_Debito.Credito), L.Credito_Debito))
+        End Using
+    End Sub
+
 End Class
