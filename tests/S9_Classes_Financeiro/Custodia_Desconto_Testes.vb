@@ -55,4 +55,29 @@ Public Class Custodia_Desconto_Testes
         Assert.Equal("Fornecedor", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Controlador.Receber(Cheques_Escolhidos(80D), True)).Nome_Campo)
     End Sub
 
+    ''' <summary>
+    ''' The bank's charge on a discount is taken off what it pays (the settlement's discount, paid into the bank account)
+    ''' and not owed again as a payable; the custody's charge, paid by no one, is.
+    ''' </summary>
+    <Fact>
+    Public Sub Tarifa_Do_Desconto_Sai_Do_Que_O_Banco_Paga_Uma_Vez_So()
+        Dim Desconto As New Classe_Financeiro_Contas_Manutencao_Desconto_Cheques_Duplicatas_v2(Pagar_Receber.Receber, Tela_De_Origem.Contas_A_Receber) With {.Valor_Taxa_Reais = 25D}
+        For Each Detalhe As S9_Utilitarios_Dados.Detalhes_Sub_Tabela In {Desconto.Detalhe_Cli_For, Desconto.Detalhe_Conta_Bancaria, Desconto.Formas_Recebimento_Pagamento.Detalhe_Conta_Bancaria}
+            Detalhe.Desabilita_Buscas = True
+            Detalhe.Valor_Salvar = 1
+        Next
+        Dim Faturas As New List(Of Financeiro_Contas) From {New Financeiro_Contas With {.Ordem = 1, .Ordem_Cli_For = 7, .Valor_Total = 400D},
+                                                            New Financeiro_Contas With {.Ordem = 2, .Ordem_Cli_For = 7, .Valor_Total = 100D}}
+        Dim Pago = Desconto.Formas_Recebimento_Pagamento
+        Pago.Insere_Conta_Forma_Pagamento(Faturas)
+        Pago.Desconto = Desconto.Valor_Taxa_Reais
+        Pago.Linha.Conta_Bancaria_Valor = Pago.Total_Geral
+        Pago.Confirmar_Recebimento(True)
+
+        Assert.Equal(475D, Classe_Financeiro_Contas_Manutencao_v2.Lancamento_Bancario(Pago, 1, 1, #5/4/2026#, "Desconto", Tela_De_Origem.Contas_A_Receber).Valor)
+        Assert.Null(Desconto.Enviar_Contas(Faturas, Situacao_Conta.DESCONTADO, #5/4/2026#, "Tarifa", True))
+        Assert.All(Faturas, Sub(F) Assert.Equal({Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.DESCONTADO), "1"}, {F.Situacao, F.Ordem_Fornecedor_Custodia_Desconto.ToString()}))
+        Assert.Equal(25D, Desconto.Enviar_Contas(Faturas, Situacao_Conta.EM_CUSTODIA, #5/4/2026#, "Tarifa", False).Valor_Total)
+    End Sub
+
 End Class

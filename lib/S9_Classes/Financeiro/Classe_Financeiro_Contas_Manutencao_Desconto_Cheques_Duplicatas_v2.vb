@@ -1,9 +1,9 @@
 Imports S9_Ambiente.Enumerador.Financeiro
 
 ''' <summary>
-''' The cheques and invoices discounted at a bank (J076): they stay open as discounted until their debtors pay,
-''' with the bank as their discount supplier, and the bank's charges (Valor_Taxa_Reais; Valor_Taxa_Porcentagem is
-''' the same in percent of the titles) become a payable to it.
+''' The cheques and invoices discounted at a bank (J076): they become discounted (DESCONTADO, the situation the return
+''' of discounted titles takes), with the bank as their discount supplier, and the bank's charges (Valor_Taxa_Reais;
+''' Valor_Taxa_Porcentagem is the same in percent of the titles) are taken off what the bank pays for them.
 ''' </summary>
 Public Class Classe_Financeiro_Contas_Manutencao_Desconto_Cheques_Duplicatas_v2
     Inherits Classe_Financeiro_Contas_Manutencao_Desconto_Custodia_v2
@@ -25,12 +25,13 @@ Public Class Classe_Financeiro_Contas_Manutencao_Desconto_Cheques_Duplicatas_v2
     End Property
 
     ''' <summary>
-    ''' Discounts the titles chosen at the bank (Validar_Dados first): they become open discounted accounts of the
-    ''' bank and its charges a payable, and what the bank pays for them (the payment screen's Formas_Recebimento_Pagamento)
-    ''' is written as its settlement with its bank entry. True when they were written. Abrir_Modal_Senha is the screen's concern.
+    ''' Discounts the titles chosen at the bank (Validar_Dados first): they become discounted accounts of the bank, and
+    ''' what the bank pays for them, less its charges (the payment screen's Formas_Recebimento_Pagamento, whose discount
+    ''' they are), is written as its settlement with its bank entry. True when they were written. Abrir_Modal_Senha is
+    ''' the screen's concern.
     ''' </summary>
     Public Overrides Function Receber(clientes_Select As IEnumerable, Optional Abrir_Modal_Senha As Boolean = False) As Task(Of Boolean)
-        Return Enviar_Ao_Banco(clientes_Select, Situacao_Conta.Aberto_Descontado, "Tarifa de desconto de títulos", Formas_Recebimento_Pagamento)
+        Return Enviar_Ao_Banco(clientes_Select, Situacao_Conta.DESCONTADO, "Tarifa de desconto de títulos", Formas_Recebimento_Pagamento)
     End Function
 
     ''' <summary>Clears the discount being typed (bank, account, charges, simulation).</summary>

@@ -57,9 +57,9 @@ Public Class Classe_Financeiro_Contas_Manutencao_Desconto_Custodia_v2
     ''' <summary>
     ''' Sends the accounts given to the bank: each takes the situation Situacao, the bank as its custody/discount
     ''' supplier and the bank account; the charges become a payable to the bank due on Data_Quitacao. With Formas (what
-    ''' the bank pays, typed on the payment screen; checked by Confirmar_Recebimento) its settlement is written too, with
-    ''' what it takes and gives besides its forms (Gravar_Lancamentos: the bank entry of the amount paid into the bank
-    ''' account). One transaction.
+    ''' the bank pays, typed on the payment screen, the charges taken off as its discount; checked by Confirmar_Recebimento)
+    ''' its settlement is written instead, with what it takes and gives besides its forms (Gravar_Lancamentos: the bank
+    ''' entry of the amount paid into the bank account), and the charges are not owed again. One transaction.
     ''' </summary>
     Protected Function Enviar_Ao_Banco(Contas As IEnumerable, Situacao As Situacao_Conta, Descricao_Tarifa As String,
                                        Optional Formas As Classe_Formas_Recebimento_Pagamento_v2 = Nothing) As Task(Of Boolean)
@@ -67,27 +67,15 @@ Public Class Classe_Financeiro_Contas_Manutencao_Desconto_Custodia_v2
         Valor_Total = Contas.Cast(Of IFinanceiro_Contas)().Sum(Function(C) C.Valor_Total)
         Validar_Dados()
         If Formas IsNot Nothing Then Formas.Confirmar_Recebimento(True)
-        Dim Fornecedor = Ordem(Detalhe_Cli_For), Conta_Bancaria = Ordem(Detalhe_Conta_Bancaria), Plano = Ordem(Detalhe_Plano_Contas3_Conta_Pagar)
-        Dim Codigo_Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao)
+        Dim Fornecedor = Ordem(Detalhe_Cli_For)
         Dim Data = If(Data_Quitacao, Date.Today)
         Return Task.Run(
             Function()
                 Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID), Transacao = Contexto.Database.BeginTransaction()
                     Dim Enviadas = Contexto.Set(Of Financeiro_Contas)().Where(Function(C) Ordens.Contains(C.Ordem)).ToList()
                     If Enviadas.Count = 0 Then Return False
-                    For Each Conta In Enviadas
-                        Conta.Situacao = Codigo_Situacao
-                        Conta.Ordem_Fornecedor_Custodia_Desconto = Fornecedor
-                        Conta.Ordem_Conta_Bancaria = Conta_Bancaria
-                    Next
-                    If Valor_Taxa_Reais > 0 Then
-                        Contexto.Set(Of Financeiro_Contas)().Add(New Financeiro_Contas With {
-                            .Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Pagar), .Tipo = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Carteira),
-                            .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto), .Descricao = If(Descricao_Historico, Descricao_Tarifa),
-                            .Ordem_Cli_For = Fornecedor, .Ordem_Conta_Bancaria = Conta_Bancaria, .Ordem_Plano_Contas3 = Plano,
-                            .Ordem_Filial = Enviadas(0).Ordem_Filial, .Data_Emissao = Data, .Data_Vencimento = Data,
-                            .Valor_Base = Valor_Taxa_Reais, .Valor_Total = Valor_Taxa_Reais, .Tela_Origem = Tela_Origem.ToString()})
-                    End If
+                    Dim Tarifa = Enviar_Contas(Enviadas, Situacao, Data, Descricao_Tarifa, Formas IsNot Nothing)
+                    If Tarifa IsNot Nothing Then Contexto.Set(Of Financeiro_Contas)().Add(Tarifa)
                     Contexto.SaveChanges()
                     If Formas IsNot Nothing Then
                         If Formas.Linha.Ordem_Cli_For = 0 Then Formas.Linha.Ordem_Cli_For = Fornecedor
@@ -99,6 +87,29 @@ Public Class Classe_Financeiro_Contas_Manutencao_Desconto_Custodia_v2
                 End Using
                 Return True
             End Function)
+    End Function
+
+    ''' <summary>
+    ''' The accounts sent (Enviadas) take the situation Situacao, the bank chosen (Detalhe_Cli_For) as their custody or
+    ''' discount supplier and its account (Detalhe_Conta_Bancaria). Returns the payable of the bank's charges
+    ''' (Valor_Taxa_Reais, on the plan Detalhe_Plano_Contas3_Conta_Pagar, due on Data), or Nothing without charges or when
+    ''' the bank took them off what it paid (Taxa_Descontada_Do_Pagamento), so they are not owed twice.
+    ''' </summary>
+    Public Function Enviar_Contas(Enviadas As IList(Of Financeiro_Contas), Situacao As Situacao_Conta, Data As Date, Descricao_Tarifa As String,
+                                  Taxa_Descontada_Do_Pagamento As Boolean) As Financeiro_Contas
+        Dim Fornecedor = Ordem(Detalhe_Cli_For), Conta_Bancaria = Ordem(Detalhe_Conta_Bancaria)
+        For Each Conta In Enviadas
+            Conta.Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao)
+            Conta.Ordem_Fornecedor_Custodia_Desconto = Fornecedor
+            Conta.Ordem_Conta_Bancaria = Conta_Bancaria
+        Next
+        If Valor_Taxa_Reais <= 0 OrElse Taxa_Descontada_Do_Pagamento Then Return Nothing
+        Return New Financeiro_Contas With {
+            .Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Pagar), .Tipo = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Carteira),
+            .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto), .Descricao = If(Descricao_Historico, Descricao_Tarifa),
+            .Ordem_Cli_For = Fornecedor, .Ordem_Conta_Bancaria = Conta_Bancaria, .Ordem_Plano_Contas3 = Ordem(Detalhe_Plano_Contas3_Conta_Pagar),
+            .Ordem_Filial = Enviadas(0).Ordem_Filial, .Data_Emissao = Data, .Data_Vencimento = Data,
+            .Valor_Base = Valor_Taxa_Reais, .Valor_Total = Valor_Taxa_Reais, .Tela_Origem = Tela_Origem.ToString()}
     End Function
 
 End Class
