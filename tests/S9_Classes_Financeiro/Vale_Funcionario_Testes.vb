@@ -37,4 +37,19 @@ Public Class Vale_Funcionario_Testes
         Assert.Equal(#6/30/2026#, Conta.Data_Vencimento.Value)
     End Sub
 
+    ''' <summary>A voucher paid from the bank with no bank account is refused before anything is written.</summary>
+    <Fact>
+    Public Sub Vale_Pago_Do_Banco_Sem_Conta_E_Recusado_Sem_Gravar_Nada()
+        Dim Comandos = Consultas_Traduzidas_Testes.Comandos(
+            Sub()
+                Dim Vales As New Classe_Financeiro_Vale_Funcionario
+                Vales.Linha = New View_Funcionarios_Vales With {.Ordem_Funcionario = 4, .Valor = 200D, .Descricao = "Adiantamento", .Data_Vencimento = #6/30/2026#}
+                Dim Pagamento As New Classe_Formas_Recebimento_Pagamento_v2(S9_Ambiente.Enumerador.Financeiro.Pagar_Receber.Pagar,
+                                                                            S9_Ambiente.Enumerador.Financeiro.Tela_De_Origem.Lancamento_Baixa_Vales_Funcionario, 0, 0, 200D)
+                Pagamento.Linha.Conta_Bancaria_Valor = 200D
+                Assert.Equal("Conta Bancária", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Vales.Gravar_Vale(Pagamento)).Nome_Campo)
+            End Sub)
+        Assert.DoesNotContain(Comandos, Function(C) C.StartsWith("INSERT"))
+    End Sub
+
 End Class

@@ -87,34 +87,42 @@ Public Class Classe_Financeiro_Vale_Funcionario
     End Sub
 
     ''' <summary>
-    ''' Writes the voucher being given (Validar_Linha first) with its payment to the employee confirmed on the payment
-    ''' screen: the payment (Formas.Gravar_Linha, with its cheques, card slips and instalments, each becoming an open
-    ''' payable), the payable of the voucher paid by it (Conta_Do_Vale), to which the voucher is linked, what the payment
-    ''' takes and gives besides its forms (Formas.Gravar_Lancamentos: the bank entry of what is paid from a bank account,
-    ''' credit used) and the voucher.
+    ''' Writes the voucher being given with its payment to the employee confirmed on the payment screen, checked first
+    ''' (Validar_Linha, and the bank account of what is paid from one, Lancamento_Bancario) and then written in one save:
+    ''' the payment (to the employee's supplier record) with its cheques, card slips and instalments,
+    ''' each becoming an open payable (Adicionar_Formas_Contas), the payable of the voucher paid by it (Conta_Do_Vale), to
+    ''' which the voucher is linked, what the payment takes and gives besides its forms (Formas.Gravar_Lancamentos: the
+    ''' bank entry of what is paid from a bank account, credit used) and the voucher. A refusal writes nothing.
     ''' </summary>
     Public Sub Gravar_Vale(Formas As Classe_Formas_Recebimento_Pagamento_v2)
         Validar_Linha()
-        Formas.Gravar_Linha()
+        Formas.Confirmar_Recebimento(False)
         Dim Ordem = Linha.Ordem_Funcionario
         Dim Filial As Integer = If(Ambiente.Filial_Atual.Instancia Is Nothing, 0, CInt(Ambiente.Filial_Atual.Instancia.Ordem))
         Dim Plano = CInt(Val(If(Formas.Detalhe_Plano_Contas3.Valor_Salvar, 0)))
         If Plano = 0 Then Plano = Controlador_Configuracao.ORDEM_PLANO_CONTAS3_PADRAO_RECDESP
         If Plano = 0 Then Plano = CInt(Val(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Controlador_Configuracao.Plano_Contas_Receita_Despesa_Padrao)))
-        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+        Dim Data = If(Formas.Linha.Data, Date.Today)
+        Classe_Financeiro_Contas_Manutencao_v2.Lancamento_Bancario(Formas, 0, Filial, Data, Linha.Descricao, Tela_De_Origem.Lancamento_Baixa_Vales_Funcionario)
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID), Transacao = Contexto.Database.BeginTransaction()
             Dim Cli_For = Contexto.Set(Of Funcionarios)().Where(Function(F) F.Ordem = Ordem).Select(Function(F) F.Ordem_Cli_For).FirstOrDefault()
+            Formas.Linha.Ordem_Cli_For = Cli_For
+            Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Add(Formas.Linha)
+            Contexto.SaveChanges()
             Dim Conta = Conta_Do_Vale(Linha, Formas.Linha, Cli_For, Filial, Plano)
             Contexto.Set(Of Financeiro_Contas)().Add(Conta)
-            Dim Data = If(Formas.Linha.Data, Date.Today)
-            For Each Forma In Formas.Formas_Contas
-                Contexto.Set(Of Financeiro_Contas)().Add(Formas.Conta_Da_Forma(Forma, Conta.Pagar_Receber, Linha.Descricao, If(Forma.Ordem_Cli_For <> 0, Forma.Ordem_Cli_For, Cli_For),
-                                                                             Filial, Plano, 0, 0, Data, Tela_De_Origem.Lancamento_Baixa_Vales_Funcionario))
-            Next
+            Formas.Adicionar_Formas_Contas(Contexto, Linha.Descricao, Filial, Plano, 0, 0, Data, Tela_De_Origem.Lancamento_Baixa_Vales_Funcionario)
             Contexto.SaveChanges()
             Formas.Gravar_Lancamentos(Contexto, Cli_For, Filial, Data, Linha.Descricao)
             Linha.Ordem_Financeiro_Contas = Conta.Ordem
+            Contexto.Set(Of View_Funcionarios_Vales)().Add(Linha)
+            Contexto.SaveChanges()
+            Transacao.Commit()
         End Using
-        Gravar_Linha()
+        ' Written: the row's own context no longer holds it as one to insert.
+        Contexto_Linha.Entry(Linha).State = System.Data.Entity.EntityState.Detached
+        Linha_Nova = False
+        Formas.Ocorreu_Alteracao = False
     End Sub
 
     ''' <summary>
