@@ -17,6 +17,12 @@ Public Class Conta_Caderno_Manutencao_Testes
         Assert.Equal("Valor a Baixar", Assert.Throws(Of Campo_Incorreto)(Sub() Controlador.Validar_Linha()).Nome_Campo)
         Controlador.Valor_Baixar = 20D
         Controlador.Validar_Linha()
+
+        ' A discount receives nothing: its settlement goes through with nothing paid.
+        Controlador.Transfere_Configuracoes_Formas_Recebimento_Pagamento()
+        Controlador.Preenche_Informacoes_Valor()
+        Controlador.Formas_Recebimento_Pagamento.Confirmar_Recebimento(True)
+        Assert.Equal(0D, Controlador.Formas_Recebimento_Pagamento.Linha.Valor_Total)
     End Sub
 
     <Fact>

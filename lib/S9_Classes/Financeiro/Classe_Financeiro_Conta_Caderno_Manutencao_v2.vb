@@ -221,16 +221,15 @@ Public Class Classe_Financeiro_Conta_Caderno_Manutencao_v2
 
     ''' <summary>
     ''' The entries the settlement pays: by a receipt or a tab exit what each leaves open; by a discount or an addition
-    ''' its share of the value typed (Partes_Valor); by a withdrawal the value of the quantity typed, in the proportion of the entry's value to its
-    ''' quantity.
+    ''' nothing (the value typed changes the entries, Baixar_Lancamentos, and nothing is received); by a withdrawal the
+    ''' value of the quantity typed, in the proportion of the entry's value to its quantity.
     ''' </summary>
     Public Sub Preenche_Informacoes_Valor()
-        Dim Partes = Partes_Valor(Lista_Selecionados, Valor_Baixar)
         For Each Lancamento In Lista_Selecionados
             Dim Valor As Decimal
             Select Case Tipo_Baixa
                 Case Tipo_Baixa_Conta_Caderno.Desconto, Tipo_Baixa_Conta_Caderno.Acrescimo
-                    Valor = Partes(Lista_Selecionados.IndexOf(Lancamento))
+                    Valor = 0
                 Case Tipo_Baixa_Conta_Caderno.Sangria_Valor_Cliente_Nao_Recebeu
                     Valor = If(Lancamento.Qtde_Base = 0, 0D, Math.Round(Lancamento.Valor_Base * Quantidade_Movida / Lancamento.Qtde_Base, 2))
                 Case Else

@@ -611,7 +611,8 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     ''' <summary>
     ''' Checks the settlement and closes its figures in Linha, of the person chosen (else of the first account's, whose
     ''' person the accounts it makes take). With Validar: a register is needed for cash, the
-    ''' limits of interest, fine and discount hold, less than the total only where partial receipts are allowed
+    ''' limits of interest, fine and discount hold, something is paid when something is to be paid (nothing when the
+    ''' accounts come to nothing, as a tab account's discount), less than the total only where partial receipts are allowed
     ''' (payments always), more than the total only as change from cash or where the screen allows it.
     ''' </summary>
     Public Sub Confirmar_Recebimento(Optional Validar As Boolean = True)
@@ -623,7 +624,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
             Valida_Juros_Acima_Limite()
             Valida_Multa_Acima_Limite()
             Valida_Desconto_Acima_Limite()
-            If Valor_Pago_Recebido_Calculado <= 0 Then Throw New Campo_Obrigatorio_Branco("Valor", "Informe o valor " & If(Tipo_Recebimento_Pagamento = Pagar_Receber.Pagar, "pago.", "recebido."))
+            If Valor_Pago_Recebido_Calculado <= 0 AndAlso Total_Geral > 0 Then Throw New Campo_Obrigatorio_Branco("Valor", "Informe o valor " & If(Tipo_Recebimento_Pagamento = Pagar_Receber.Pagar, "pago.", "recebido."))
             If Valor_Faltante > 0 AndAlso Tipo_Recebimento_Pagamento <> Pagar_Receber.Pagar AndAlso Not Configuracoes.Permite_Recebimento_Parcial Then
                 Throw New Campo_Incorreto("Valor", "O valor informado é menor que o valor da conta e esta tela não permite recebimento parcial.")
             End If
