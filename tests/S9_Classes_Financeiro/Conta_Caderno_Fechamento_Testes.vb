@@ -47,6 +47,20 @@ Public Class Conta_Caderno_Fechamento_Testes
         Assert.Equal({25D, 15D}, Fechamento.Lancamentos_Bancarios.Select(Function(L) L.Valor))
         Assert.All(Fechamento.Lancamentos_Bancarios, Sub(L) Assert.Equal({4, 1}, {L.Ordem_Conta_Bancaria, L.Ordem_Filial}))
         Assert.All(Lancamentos, Sub(L) Assert.Equal(L.Valor_Base, L.Valor_Pago))
+        Assert.All(Fechamento.Fechamentos, Sub(C) Assert.Equal({Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Efetivada), C.Valor_Total.ToString()},
+                                                               {C.Situacao, C.Valor_Pago.ToString()}))
+    End Sub
+
+    ''' <summary>The closing day gives the due date offered: the day typed, or the chosen customer's own, of the month after the period.</summary>
+    <Fact>
+    Public Sub Dia_De_Fechamento_Da_O_Vencimento_Das_Contas()
+        Dim Fechamento As New Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2 With {.Dia_Fechamento_Conta = 31, .Data_Compras_Ate = New Date(2026, 1, 31)}
+        Assert.Equal(New Date(2026, 2, 28), Fechamento.Vencimento.Value)
+
+        Fechamento.Filtro.Detalhe_Cli_For.Desabilita_Buscas = True
+        Fechamento.Filtro.Detalhe_Cli_For.Linha_Detalhe = New Cli_For With {.Ordem = 7, .Conta_Fecha_Dia = 10}
+        Fechamento.Filtro.Detalhe_Cli_For.Valor_Salvar = 7
+        Assert.Equal(New Date(2026, 2, 10), Fechamento.Vencimento.Value)
     End Sub
 
 End Class

@@ -22,7 +22,10 @@ Public Class Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2
     Public ReadOnly Property Detalhe_Conta_Bancaria As New Detalhes_Sub_Tabela(Of Contas_Bancarias)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
 
     Public Sub New()
-        AddHandler Filtro.Detalhe_Cli_For.Valor_SalvarChanged, Sub() Envia_Propriedade_Alterada("Cliente_ID")
+        AddHandler Filtro.Detalhe_Cli_For.Valor_SalvarChanged, Sub()
+                                                                   Envia_Propriedade_Alterada("Cliente_ID")
+                                                                   Oferecer_Vencimento()
+                                                               End Sub
         Carregar_Configuracoes()
     End Sub
 
@@ -67,6 +70,7 @@ Public Class Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2
         End Get
         Set(value As Date?)
             SetProperty(_Data_Compras_Ate, value)
+            Oferecer_Vencimento()
         End Set
     End Property
 
@@ -77,8 +81,26 @@ Public Class Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2
         End Get
         Set(value As Integer?)
             SetProperty(_Dia_Fechamento_Conta, value)
+            Oferecer_Vencimento()
         End Set
     End Property
+
+    ''' <summary>
+    ''' The due date the closing day gives, which the screen offers as the receivables' (Vencimento): the customer's own
+    ''' day (Cli_For.Conta_Fecha_Dia) when one is chosen, else the day typed, in the month after the period's end; nothing
+    ''' changes without a day or an end.
+    ''' </summary>
+    Private Sub Oferecer_Vencimento()
+        Dim Cliente = Filtro.Detalhe_Cli_For.Linha_Detalhe
+        Dim Dia = If(Cliente_ID.HasValue, If(Cliente Is Nothing OrElse Cliente.Conta_Fecha_Dia <= 0, Nothing, CType(Cliente.Conta_Fecha_Dia, Integer?)), Dia_Fechamento_Conta)
+        If Dia.HasValue AndAlso Data_Compras_Ate.HasValue Then Vencimento = Vencimento_Do_Dia(Data_Compras_Ate.Value, Dia.Value)
+    End Sub
+
+    ''' <summary>The closing day Dia of the month after Fim (the month's last day when it has fewer).</summary>
+    Public Shared Function Vencimento_Do_Dia(Fim As Date, Dia As Integer) As Date
+        Dim Mes = Fim.AddMonths(1)
+        Return New Date(Mes.Year, Mes.Month, Math.Max(1, Math.Min(Dia, Date.DaysInMonth(Mes.Year, Mes.Month))))
+    End Function
 
     ''' <summary>1: the customer's own closing day; 2: the day chosen on the screen.</summary>
     Public Property Data_Type_Fechamento As Integer
@@ -157,8 +179,9 @@ Public Class Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2
     ''' <summary>
     ''' Closes the tab accounts of the filters: the open entries bought in the period (Data_Compras_De to Data_Compras_Ate)
     ''' are valued at the price table chosen and closed by each customer (Fechar, with the customers' own closing days),
-    ''' in one save: the receivables and bank entries of the options ticked, and with Gerar_Saida each customer's exit
-    ''' movement (Gravar_Saida); the customers closed go to Lista_Fechamentos.
+    ''' in one save: the receivables and bank entries of the options ticked (a receivable paid into the bank keeps its
+    ''' entry, Ordem_Lancamento_Bancario), and with Gerar_Saida each customer's exit movement (Gravar_Saida); the customers
+    ''' closed go to Lista_Fechamentos.
     ''' </summary>
     Public Sub Fechar_Contas()
         Dim Aberto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
@@ -176,6 +199,12 @@ Public Class Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2
             Contexto.Set(Of Financeiro_Contas)().AddRange(Contas)
             Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)().AddRange(Lancamentos_Bancarios)
             Contexto.SaveChanges()
+            If Gerar_Receber AndAlso Gerar_Saida Then
+                For I = 0 To Fechamentos.Count - 1
+                    Fechamentos(I).Ordem_Lancamento_Bancario = Lancamentos_Bancarios(I).Ordem
+                Next
+                Contexto.SaveChanges()
+            End If
             If Gerar_Saida Then
                 For Each Fechamento In Fechamentos
                     Gravar_Saida(Contexto, Fechamento, Lancamentos.Where(Function(L) L.Ordem_Cli_For = Fechamento.Ordem_Cli_For).ToList())
@@ -200,9 +229,10 @@ Public Class Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2
     ''' are valued at it first (Classe_Financeiro_Conta_Caderno_Atualizar_Valores_v2.Atualizar_Valor); the close is of
     ''' what they leave open (Classe_Financeiro_Conta_Caderno_v2.Saldo), of the kind, chart of accounts and description
     ''' chosen, due on Vencimento (else on the closing day, the screen's or, Data_Type_Fechamento 1, the customer's own in
-    ''' Dias_Clientes, of the month after the period; else at the period's end). The entries are paid in full on Data and
-    ''' closed; a customer whose balance is not above zero is not closed. Returns the closes as receivables when
-    ''' Gerar_Receber (none otherwise); with Gerar_Saida each close is paid into the bank account chosen (Lancamentos_Bancarios).
+    ''' Dias_Clientes, of the month after the period: Vencimento_Do_Dia; else at the period's end). The entries are paid in
+    ''' full on Data and closed; a customer whose balance is not above zero is not closed. Returns the closes as receivables
+    ''' when Gerar_Receber (none otherwise); with Gerar_Saida each close is paid into the bank account chosen
+    ''' (Lancamentos_Bancarios), so its receivable is received on Data.
     ''' </summary>
     Public Function Fechar(Lancamentos As IList(Of View_Financeiro_Contas_Busca_Conta_Caderno), Precos As IDictionary(Of Integer, Decimal), Data As Date,
                            Optional Dias_Clientes As IDictionary(Of Integer, Integer) = Nothing) As List(Of Financeiro_Contas)
@@ -220,8 +250,7 @@ Public Class Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2
             If Valor <= 0 Then Continue For
             Dim Dia = If(Data_Type_Fechamento = 1, If(Dias_Clientes IsNot Nothing AndAlso Dias_Clientes.ContainsKey(Cliente.Key) AndAlso Dias_Clientes(Cliente.Key) > 0,
                                                        Dias_Clientes(Cliente.Key), CType(Nothing, Integer?)), Dia_Fechamento_Conta)
-            Dim Mes = Fim.AddMonths(1)
-            Dim Vence As Date = If(Vencimento, If(Dia.HasValue, New Date(Mes.Year, Mes.Month, Math.Max(1, Math.Min(Dia.Value, Date.DaysInMonth(Mes.Year, Mes.Month)))), Fim))
+            Dim Vence As Date = If(Vencimento, If(Dia.HasValue, Vencimento_Do_Dia(Fim, Dia.Value), Fim))
             Fechamentos.Add(New Financeiro_Contas With {
                 .Pagar_Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber),
                 .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto),
@@ -230,6 +259,11 @@ Public Class Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2
                 .Ordem_Vendedor1 = Cliente.First().Ordem_Vendedor1, .Descricao = Descricao,
                 .Data_Emissao = Data, .Data_Vencimento = Vence, .Valor_Base = Valor, .Valor_Total = Valor})
             If Gerar_Saida Then
+                Dim Fechamento = Fechamentos.Last()
+                Fechamento.Situacao = Efetivada
+                Fechamento.Valor_Pago = Valor
+                Fechamento.Valor_Total_Cobrado = Valor
+                Fechamento.Data_Pagamento = Data
                 Lancamentos_Bancarios.Add(New Financeiro_Contas_Bancarias_Lancamentos With {
                     .Ordem_Conta_Bancaria = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Conta_Bancaria), .Ordem_Filial = Cliente.First().Ordem_Filial,
                     .Ordem_Cli_For = Cliente.Key, .Data_Emissao = Data, .Data_Gravacao = Date.Now, .Descricao = Descricao, .Valor = Valor,
