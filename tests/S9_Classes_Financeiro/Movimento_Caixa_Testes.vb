@@ -85,6 +85,7 @@ Public Class Movimento_Caixa_Testes
             Assert.Equal(Lancamentos.Select(Function(L) L.Ordem), Cheques.Select(Function(C) C.Ordem_Lancamento_Bancario))
             Assert.Equal({150D, 250D}, Lancamentos.Select(Function(L) L.Valor))
             Assert.Equal({"101", "102"}, Lancamentos.Select(Function(L) L.Numero_Documento))
+            Assert.Equal({"101", "102"}, Lancamentos.Select(Function(L) L.Cheque_Numero))
             Assert.All(Lancamentos, Sub(L) Assert.Equal({1, 2}, {L.Ordem_Conta_Bancaria, L.Ordem_Filial}))
             Assert.All(Lancamentos, Sub(L) Assert.Equal(Classe_Financeiro_Contas_Filtros_v2.Codigo(Credito_Debito.Credito), L.Credito_Debito))
         End Using

@@ -35,4 +35,16 @@ Public Class Cheques_Relatorio_Testes
         Assert.Equal({1, 3}, Relatorio.Filtrar_Situacoes(Cheques, Registros).Select(Function(C) C.Ordem))
     End Sub
 
+    ''' <summary>A discounted cheque (the situation the discount leaves, the return and the write-off take) is open until its write-off dates it.</summary>
+    <Fact>
+    Public Sub Descontados_Abertos_E_Baixados_Se_Separam_Pela_Baixa()
+        Dim Descontado = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.DESCONTADO)
+        Assert.Equal(Descontado, Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Aberto_Descontado))
+        Dim Cheques = {New Financeiro_Contas With {.Ordem = 5, .Situacao = Descontado},
+                       New Financeiro_Contas With {.Ordem = 6, .Situacao = Descontado, .Data_Pagamento = #5/4/2026#}}.AsQueryable()
+        Dim Registros = New List(Of Financeiro_Formas_Recebimento_Pagamento_v2)().AsQueryable()
+        Assert.Equal({5}, (New Classe_Cheques_Relatorio With {.Descontado = True}).Filtrar_Situacoes(Cheques, Registros).Select(Function(C) C.Ordem))
+        Assert.Equal({6}, (New Classe_Cheques_Relatorio With {.Descontado_Baixado = True}).Filtrar_Situacoes(Cheques, Registros).Select(Function(C) C.Ordem))
+    End Sub
+
 End Class

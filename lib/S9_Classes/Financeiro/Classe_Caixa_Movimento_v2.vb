@@ -352,13 +352,13 @@ Public Class Classe_Caixa_Movimento_v2
 
         ''' <summary>
         ''' A cheque deposited in the bank account Ordem_Conta_Bancaria: its bank entry, the credit of its value with its
-        ''' number as the document, is written in Contexto, and the cheque becomes deposited (Depositada) in that account
-        ''' with that entry (Ordem_Lancamento_Bancario), as the return of deposited cheques and the consolidation read it.
+        ''' number as the document and the cheque's, is written in Contexto, and the cheque becomes deposited (Depositada)
+        ''' in that account with that entry (Ordem_Lancamento_Bancario), as the return of deposited cheques and the consolidation read it.
         ''' </summary>
         Public Shared Sub Depositar(Contexto As S9DbContext, Cheque As Financeiro_Contas, Ordem_Conta_Bancaria As Integer, Ordem_Filial As Integer, Data As Date, Descricao As String)
             Dim Lancamento As New Financeiro_Contas_Bancarias_Lancamentos With {
                 .Ordem_Conta_Bancaria = Ordem_Conta_Bancaria, .Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Cheque.Ordem_Cli_For, .Data_Emissao = Data.Date,
-                .Data_Gravacao = Data, .Numero_Documento = Cheque.Cheque_Numero, .Descricao = If(String.IsNullOrWhiteSpace(Descricao), "Depósito de cheque", Descricao),
+                .Data_Gravacao = Data, .Numero_Documento = Cheque.Cheque_Numero, .Cheque_Numero = Cheque.Cheque_Numero, .Descricao = If(String.IsNullOrWhiteSpace(Descricao), "Depósito de cheque", Descricao),
                 .Valor = Cheque.Valor_Total, .Credito_Debito = Codigo(Credito_Debito.Credito), .Tela_Origem = Tela_De_Origem.Caixa_Movimentacao.ToString()}
             Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)().Add(Lancamento)
             Contexto.SaveChanges()

@@ -6,8 +6,8 @@ Imports S9_Utilitarios_Dados
 
 ''' <summary>
 ''' The settlement of discounted cheques and invoices (J079, screen Tela_Minha_Lista_Baixa_Descontados): the accounts
-''' receivable left open as discounted at a bank (Aberto_Descontado) whose debtors paid the bank are written off as
-''' discounted (DESCONTADO), paid in full on the date of receipt (Data_Quitacao) under the plan of accounts chosen
+''' receivable discounted at a bank (Aberto_Descontado, the DESCONTADO the discount leaves) whose debtors paid the bank
+''' are written off, paid in full on the date of receipt (Data_Quitacao) under the plan of accounts chosen
 ''' (Detalhe_Plano_Contas). Linha holds the value of the accounts chosen (Valor_Base) for the screen to show.
 ''' </summary>
 Public Class Classe_Financeiro_Contas_Baixa_Descontados_v2
@@ -21,7 +21,7 @@ Public Class Classe_Financeiro_Contas_Baixa_Descontados_v2
     End Sub
 
     ''' <summary>
-    ''' Writes off the accounts given that are still open as discounted: each becomes DESCONTADO, paid in full on
+    ''' Writes off the accounts given that are discounted: each stays DESCONTADO, paid in full on
     ''' Data_Quitacao, with the plan of accounts chosen. The date of receipt and the plan are required. One save.
     ''' </summary>
     Public Sub Gravar_Baixa_Descontados(Contas As IEnumerable)

@@ -67,13 +67,14 @@ Public Class Classe_Cheques_Relatorio
         If Em_Aberto Then Codigos.Add(C_(Situacao_Conta.Em_Aberto))
         If Devolvido Then Codigos.Add(C_(Situacao_Conta.Devolvido))
         If Custodiado Then Codigos.Add(C_(Situacao_Conta.EM_CUSTODIA))
-        If Descontado Then Codigos.Add(C_(Situacao_Conta.Aberto_Descontado))
-        If Descontado_Baixado Then Codigos.Add(C_(Situacao_Conta.DESCONTADO))
         If Cancelado Then Codigos.AddRange({C_(Situacao_Conta.Cancelada), C_(Situacao_Conta.Cancelado)})
         If Depositados Then Codigos.Add(C_(Situacao_Conta.Depositada))
         Dim Efetivada = C_(Situacao_Conta.Efetivada), Pagar = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Pagar)
         Dim Com_Repassados = Repassado, Com_Recebidos = Recebido, Com_Renegociados = Renegociado
+        ' A discounted cheque is open until its write-off gives it the date its debtor paid the bank.
+        Dim Descontada = C_(Situacao_Conta.DESCONTADO), Com_Descontados = Descontado, Com_Baixados = Descontado_Baixado
         Return Contas.Where(Function(C) Codigos.Contains(C.Situacao) OrElse (Com_Renegociados AndAlso If(C.Ordem_Renegociado_Agrupado, 0) <> 0) OrElse
+                                        (C.Situacao = Descontada AndAlso If(C.Data_Pagamento.HasValue, Com_Baixados, Com_Descontados)) OrElse
                                         (C.Situacao = Efetivada AndAlso
                                          If(Registros.Any(Function(R) R.Ordem = C.Ordem_Formas_Recebimento_Pagamento AndAlso R.Pagar_Receber = Pagar), Com_Repassados, Com_Recebidos)))
     End Function

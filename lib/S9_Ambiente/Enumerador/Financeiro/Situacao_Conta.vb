@@ -12,7 +12,9 @@ Namespace Enumerador.Financeiro
         Depositada
         DESCONTADO
         EM_CUSTODIA
-        Aberto_Descontado
+        ' A title discounted at a bank, under the name the write-off of discounted titles reads: the same situation the
+        ' discount leaves and the return of discounted titles takes.
+        Aberto_Descontado = DESCONTADO
     End Enum
 
 End Namespace
