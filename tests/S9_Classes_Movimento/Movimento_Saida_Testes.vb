@@ -235,4 +235,30 @@ Public Class Movimento_Saida_Testes
                      Assert.Throws(Of InvalidOperationException)(Sub() Call New Efetivado_Inicio_Gravacao(Efetivada).Verificar("saída")).Message)
     End Sub
 
+    ''' <summary>
+    ''' Deleting a written sale removes, with the sale, its two items and its search row (which the movement search lists),
+    ''' in one save.
+    ''' </summary>
+    <Fact>
+    Public Sub Apagar_Movimento_Remove_Seus_Itens_E_Sua_Linha_De_Pesquisa()
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Venda As New Classe_Movimento_Saida_Tela_Saida(True)
+                Venda.Linha = New Movimento With {.Ordem = 5, .Sequencia = 5}
+                Venda.Linha_Nova = False
+                For Each Ordem In {11, 12}
+                    Dim Item = Venda.Controlador_Itens.Instanciar_Linha()
+                    Item.Linha_Banco_Dados.Ordem = Ordem
+                    Item.Linha_Banco_Dados.Ordem_Movimento = 5
+                    Venda.Controlador_Itens.Lista.Add(Item)
+                Next
+                Venda.Contexto_Linha.Set(Of View_Movimento_Pesquisa)().Attach(New View_Movimento_Pesquisa With {.Ordem = 5, .Ordem_Movimento = 5})
+                Venda.Apagar_Linha()
+                Assert.Empty(Venda.Controlador_Itens.Lista)
+            End Sub)
+        Dim Tabela = Function(Sql As String) Sql.Substring(0, Sql.IndexOf("]"c, Sql.IndexOf("[dbo].[") + 7) + 1)
+        Assert.Equal({"DELETE [dbo].[Movimento]", "DELETE [dbo].[View_Movimento_Pesquisa]", "DELETE [dbo].[View_Movimento_Prod_Serv]", "DELETE [dbo].[View_Movimento_Prod_Serv]"},
+                     Servidor.Comandos.Where(Function(C) C.StartsWith("DELETE")).Select(Tabela).OrderBy(Function(T) T))
+    End Sub
+
 End Class

@@ -155,16 +155,4 @@ Public Class Classe_Movimento_NFe_Complementar
                         End Sub)
     End Function
 
-    ''' <summary>Deletes the note with its items.</summary>
-    Public Overrides Sub Apagar_Linha()
-        If Linha IsNot Nothing AndAlso Not Linha_Nova Then
-            For Each Item In Controlador_Itens.Lista.ToList()
-                Item.Linha_Banco_Dados.Linha_Excluida = True
-            Next
-            Controlador_Itens.Preparar_Gravacao(Contexto_Linha, Linha.Ordem)
-        End If
-        MyBase.Apagar_Linha()
-        Controlador_Itens.Inicia_Lista_Editavel()
-    End Sub
-
 End Class

@@ -756,6 +756,25 @@ Public MustInherit Class Classe_Movimento
     End Sub
 
     ''' <summary>
+    ''' Deletes the movement with what its save wrote for it, in one save: its items with their lots and serial numbers
+    ''' (a serial number it moved is marked back, Controlador_Itens.Preparar_Gravacao) and its search row
+    ''' (View_Movimento_Pesquisa), which the movement searches list.
+    ''' </summary>
+    Public Overrides Sub Apagar_Linha()
+        If Linha IsNot Nothing AndAlso Not Linha_Nova Then
+            For Each Item In Controlador_Itens.Lista.ToList()
+                Item.Linha_Banco_Dados.Linha_Excluida = True
+            Next
+            Controlador_Itens.Preparar_Gravacao(Contexto_Linha, Linha.Ordem)
+            Dim Pesquisas = Contexto_Linha.Set(Of View_Movimento_Pesquisa)()
+            Dim Pesquisa = Pesquisas.Find(Linha.Ordem)
+            If Pesquisa IsNot Nothing Then Pesquisas.Remove(Pesquisa)
+        End If
+        MyBase.Apagar_Linha()
+        Controlador_Itens.Inicia_Lista_Editavel()
+    End Sub
+
+    ''' <summary>
     ''' Keeps the movement's search row (View_Movimento_Pesquisa, under the movement's key) as the movement was written:
     ''' its number, person, operation and kind, branch, seller, note model and effected flags, which the movement
     ''' searches, the reports and the reading of the movement (its operation, Acha1) go by. It is filled in the
@@ -765,7 +784,7 @@ Public MustInherit Class Classe_Movimento
     Private Sub Preencher_Pesquisa()
         Dim Ordem = Linha.Ordem, Cli_For = Linha.Ordem_Cli_For
         Dim Pesquisas = Contexto_Linha.Set(Of View_Movimento_Pesquisa)()
-        Dim Pesquisa = Pesquisas.FirstOrDefault(Function(V) V.Ordem = Ordem)
+        Dim Pesquisa = Pesquisas.Find(Ordem)
         If Pesquisa Is Nothing Then Pesquisa = Pesquisas.Add(New View_Movimento_Pesquisa With {.Ordem = Ordem})
         Dim Lida = If(_Controlador_Cli_For Is Nothing, Nothing, _Controlador_Cli_For.Linha)
         Dim Pessoa = If(Lida IsNot Nothing AndAlso Lida.Ordem = Cli_For, New With {Lida.Codigo, Lida.Nome},
@@ -1540,21 +1559,13 @@ Public MustInherit Class Classe_Movimento
     End Sub
 
     ''' <summary>
-    ''' Deletes the movement on the screen from the database, with its items unless Somente_Movimento,
-    ''' and starts a new one.
+    ''' Deletes the movement on the screen from the database with what its save wrote (Apagar_Linha: its items go with it,
+    ''' whatever Somente_Movimento says) and starts a new one.
     ''' </summary>
     Public Function Excluir_Linha_Atual(Somente_Movimento As Boolean) As Task
         If Linha Is Nothing OrElse Linha_Nova Then
             Nova_Linha()
             Return Task.CompletedTask
-        End If
-        Dim Ordem = Linha.Ordem
-        If Not Somente_Movimento Then
-            Using Contexto As New S9DbContext(S9DbContext.Conexao)
-                Dim Conjunto = Contexto.Set(Of View_Movimento_Prod_Serv)()
-                Conjunto.RemoveRange(Conjunto.Where(Function(I) I.Ordem_Movimento = Ordem).ToList())
-                Contexto.SaveChanges()
-            End Using
         End If
         Apagar_Linha()
         Nova_Linha()
