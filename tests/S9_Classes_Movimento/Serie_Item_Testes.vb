@@ -73,4 +73,43 @@ Public Class Serie_Item_Testes
         Next
     End Sub
 
+    ''' <summary>
+    ''' The save marks an item's lot and serial number as the item counts in the stock: a sale effected takes serial number 7
+    ''' (no longer available) and its lot counts; undoing its stock gives the serial number back and the lot stops counting;
+    ''' an entry (a return) effected makes the serial number available again.
+    ''' </summary>
+    <Fact>
+    Public Sub Serie_E_Lote_Marcados_Pela_Saida_E_Pela_Entrada_Efetivadas()
+        Dim Serie_Registrada As New Prod_Serv_Serie With {.Ordem = 7, .Ordem_Prod_Serv = 5, .Serie = "S1", .Disponivel = True}
+        Dim Disponivel As New List(Of Boolean), Lote_Conta As New List(Of Decimal)
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                For Each Movimento In New Classe_Movimento() {New Classe_Movimento_Saida_Tela_Saida, New Classe_Movimento_Entrada_Tela_Entrada}
+                    Movimento.Nova_Linha()
+                    Movimento.Contexto_Linha.Set(Of Prod_Serv_Serie)().Attach(Serie_Registrada)
+                    Dim Item = Movimento.Controlador_Itens.Instanciar_Linha()
+                    Item.Linha_Banco_Dados.Ordem_Prod_Serv = 5
+                    Item.Quantidade = 1D
+                    Dim Lote As New View_Movimento_Prod_Serv_Lote With {.Lote = "L1", .Ordem_Prod_Serv_Lote = 9, .Quantidade_Itens = 1D}
+                    Item.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Lote.Add(Lote)
+                    Item.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Serie.Add(New View_Movimento_Prod_Serv_Serie With {.Serie = "S1", .Ordem_Prod_Serv = 5, .Ordem_Prod_Serv_Serie = 7})
+                    Movimento.Controlador_Itens.Lista_Adiciona_Linha(Item)
+                    Classe_Movimento.Marcar_Estoque_Efetivado(Movimento.Linha, Movimento.Controlador_Itens.Lista_Produtos_Sem_Excluidos, True)
+                    Movimento.Gravar()
+                    Disponivel.Add(Serie_Registrada.Disponivel)
+                    Lote_Conta.Add(Lote.Estoque_Efetivado)
+                    If TypeOf Movimento Is Classe_Movimento_Saida_Tela_Saida Then
+                        Assert.True(Movimento.Efetiva_Estoque(True, False).Result)
+                        Disponivel.Add(Serie_Registrada.Disponivel)
+                        Lote_Conta.Add(Lote.Estoque_Efetivado)
+                        Serie_Registrada.Disponivel = False
+                    End If
+                    Movimento.Contexto_Linha.Entry(Serie_Registrada).State = System.Data.Entity.EntityState.Detached
+                Next
+            End Sub)
+
+        Assert.Equal({False, True, True}, Disponivel)
+        Assert.Equal({1D, 0D, 1D}, Lote_Conta)
+    End Sub
+
 End Class

@@ -1,4 +1,5 @@
 Imports System.Collections.ObjectModel
+Imports System.Data.Entity
 Imports JaltaRio_Classe_Dados
 Imports S9_Ambiente
 Imports S9_Classe_Dados
@@ -386,6 +387,7 @@ Public MustInherit Class Classe_Movimento_Item
     Friend Sub Preparar_Gravacao(Contexto As S9DbContext, Ordem_Movimento As Integer)
         Dim Conjunto = Contexto.Set(Of View_Movimento_Prod_Serv)()
         Registrar_Lotes_Series(Contexto, Ordem_Movimento)
+        Marcar_Lotes_Series(Contexto)
         For Each Item In _Lista.ToList
             Dim Linha_Item = Item.Linha_Banco_Dados
             If Linha_Item.Linha_Excluida Then
@@ -409,8 +411,7 @@ Public MustInherit Class Classe_Movimento_Item
     ''' serial number as available), so the lot and serial searches, the stock and the reports find them.
     ''' </summary>
     Private Sub Registrar_Lotes_Series(Contexto As S9DbContext, Ordem_Movimento As Integer)
-        Dim Entrada = Controlador_Movimento IsNot Nothing AndAlso Controlador_Movimento.Linha IsNot Nothing AndAlso
-                      Controlador_Movimento.Linha.Entrada_Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada))
+        Dim Entrada = Movimento_De_Entrada
         Dim Lotes As New Dictionary(Of View_Movimento_Prod_Serv_Lote, Prod_Serv_Lote)
         Dim Series As New Dictionary(Of View_Movimento_Prod_Serv_Serie, Prod_Serv_Serie)
         For Each Item In Lista_Sem_Excluidos.Select(Function(I) I.Linha_Banco_Dados)
@@ -439,6 +440,45 @@ Public MustInherit Class Classe_Movimento_Item
         Next
         For Each Par In Series.Where(Function(P) P.Value IsNot Nothing)
             Par.Key.Ordem_Prod_Serv_Serie = Par.Value.Ordem
+        Next
+    End Sub
+
+    ''' <summary>Whether the movement is an entry (Controlador_Movimento.Linha.Entrada_Saida).</summary>
+    Private ReadOnly Property Movimento_De_Entrada As Boolean
+        Get
+            Return Controlador_Movimento IsNot Nothing AndAlso Controlador_Movimento.Linha IsNot Nothing AndAlso
+                   Controlador_Movimento.Linha.Entrada_Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada))
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The items' lots and serial numbers count in the stock as their item does (Estoque_Efetivado: the lot's quantity, one
+    ''' for a serial number; nothing once the item is deleted or its stock undone), so the lot and serial searches and reports
+    ''' find them; those the written items have are read first. A serial number whose item starts or stops counting is marked
+    ''' as the stock moves (Prod_Serv_Serie.Disponivel): an exit takes it, an entry (a return) makes it available again, and
+    ''' undoing either does the opposite.
+    ''' </summary>
+    Private Sub Marcar_Lotes_Series(Contexto As S9DbContext)
+        Dim Entrada = Movimento_De_Entrada
+        Dim Gravados = _Lista.Select(Function(I) I.Linha_Banco_Dados.Ordem).Where(Function(Ordem) Ordem <> 0).ToList()
+        If Gravados.Count > 0 Then
+            Contexto.Set(Of View_Movimento_Prod_Serv_Lote)().Where(Function(L) Gravados.Contains(L.Ordem_Movimento_Prod_Serv)).Load()
+            Contexto.Set(Of View_Movimento_Prod_Serv_Serie)().Where(Function(S) Gravados.Contains(S.Ordem_Movimento_Prod_Serv)).Load()
+        End If
+        For Each Item In _Lista.Select(Function(I) I.Linha_Banco_Dados)
+            Dim Conta = Not Item.Linha_Excluida AndAlso Item.Estoque_Efetivado <> 0
+            For Each Lote In Item.NView_Movimento_Prod_Serv_Lote
+                Lote.Estoque_Efetivado = If(Conta, Lote.Quantidade_Itens, 0D)
+            Next
+            For Each Serie In Item.NView_Movimento_Prod_Serv_Serie
+                Dim Gravada = Contexto.Entry(Serie)
+                Dim Contava = Gravada.State <> Entity.EntityState.Detached AndAlso Gravada.State <> Entity.EntityState.Added AndAlso
+                              CDec(Gravada.OriginalValues("Estoque_Efetivado")) <> 0
+                Serie.Estoque_Efetivado = If(Conta, 1D, 0D)
+                If Conta = Contava OrElse Serie.Ordem_Prod_Serv_Serie = 0 Then Continue For
+                Dim Registrada = Contexto.Set(Of Prod_Serv_Serie)().Find(Serie.Ordem_Prod_Serv_Serie)
+                If Registrada IsNot Nothing Then Registrada.Disponivel = (Conta = Entrada)
+            Next
         Next
     End Sub
 #End Region
