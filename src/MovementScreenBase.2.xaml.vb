@@ -647,7 +647,7 @@ Partial Public MustInherit Class MovementScreenBase
           AndAlso Controlador_Movimento.Controlador_Operacoes.Linha.Momento_Efetiva_Financeiro = Ex_Enumeradores.Ler_Codigo(Operacao_Momento_Efetiva_Financeiro.Sim) Then
                 Prepara_Aba_Financeiro()
 
-                If Controlador_Movimento.Linha.Total_Recebido <> Controlador_Movimento.Linha.Preco_Final_Somado _
+                If Controlador_Movimento.Recebido_Efetiva_Financeiro() _
                     OrElse Controlador_Movimento.Linha.Efetivado_Financeiro Then
                     Controlador_Movimento.Linha.Efetivado_Financeiro = True
                 Else

@@ -482,8 +482,11 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
         ' yet effected as pending. The values captured on the next two lines, taken before the
         ' balloons run, later decide whether a stock log version is created and whether
         ' Efetiva_GravaAsync is called.
+        ' The finance is effected by the receipt, or on F2 when the operation says so and what was received covers the total.
+        If Not _Iniciado_Receber Then Prepara_Aba_Financeiro()
+        Dim Efetiva_Financeiro = _Iniciado_Receber OrElse Controlador_Movimento.Recebido_Efetiva_Financeiro()
         Controlador_Movimento.Linha.Efetivando_Estoque = Not Controlador_Movimento.Linha.Efetivado_Estoque
-        Controlador_Movimento.Linha.Efetivando_Financeiro = Not Controlador_Movimento.Linha.Efetivado_Financeiro
+        Controlador_Movimento.Linha.Efetivando_Financeiro = Efetiva_Financeiro AndAlso Not Controlador_Movimento.Linha.Efetivado_Financeiro
 
         Dim Efetiva_Estoque_Antes_Gravacao = Controlador_Movimento.Linha.Efetivando_Estoque
         Dim Efetiva_Financeiro_Antes_Gravacao = Controlador_Movimento.Linha.Efetivando_Financeiro
@@ -493,7 +496,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
         ' The flags are recomputed from Efetivado_* as it stands after the balloons, so they
         ' reflect any effecting the balloons performed instead of the earlier snapshot.
         Controlador_Movimento.Linha.Efetivando_Estoque = Not Controlador_Movimento.Linha.Efetivado_Estoque
-        Controlador_Movimento.Linha.Efetivando_Financeiro = Not Controlador_Movimento.Linha.Efetivado_Financeiro
+        Controlador_Movimento.Linha.Efetivando_Financeiro = Efetiva_Financeiro AndAlso Not Controlador_Movimento.Linha.Efetivado_Financeiro
         Me.IsEnabled = True
 
         Dim BalaoUtilizado = Retornar_Balao_Recebimento_Conforme_Situacao()

@@ -236,6 +236,31 @@ Public Class Movimento_Saida_Testes
     End Sub
 
     ''' <summary>
+    ''' F2 on a sale of 50,20 whose operation effects finance on saving: with nothing received, or less than the total, the
+    ''' finance is not effected (the sale is left for its receipt), with what was received covering the total it is; an
+    ''' operation effected by hand leaves it to the receipt whatever was typed.
+    ''' </summary>
+    <Fact>
+    Public Sub Gravar_Efetiva_O_Financeiro_Somente_Com_O_Total_Recebido()
+        Dim Codigo = Function(Momento As S9_Ambiente.Enumerador.Operacao_Momento_Efetiva_Financeiro) CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Momento))
+        Dim Venda As New Classe_Movimento_Saida_Tela_Saida(True)
+        Venda.Linha = New Movimento
+        Venda.Controlador_Operacoes.Linha = New Operacoes With {.Ordem = 1, .Entrada_Saida = "S", .Momento_Efetiva_Financeiro = Codigo(S9_Ambiente.Enumerador.Operacao_Momento_Efetiva_Financeiro.Sim)}
+        Dim Recebimento = Venda.Controlador_Formas_Recebimento_Pagamento
+        Recebimento.Lista_Informacoes_Contas.Add(New Informacoes_Contas_Recebimento_Pagamento With {.Valor_Conta = 50.2D})
+
+        Assert.False(Venda.Recebido_Efetiva_Financeiro())
+        Assert.Equal(0D, Venda.Linha.Total_Recebido)
+        Recebimento.Linha.Dinheiro_Valor = 50D
+        Assert.False(Venda.Recebido_Efetiva_Financeiro())
+        Recebimento.Linha.Dinheiro_Valor = 50.2D
+        Assert.True(Venda.Recebido_Efetiva_Financeiro())
+        Assert.Equal(50.2D, Venda.Linha.Total_Recebido)
+        Venda.Controlador_Operacoes.Linha.Momento_Efetiva_Financeiro = Codigo(S9_Ambiente.Enumerador.Operacao_Momento_Efetiva_Financeiro.Manual)
+        Assert.False(Venda.Recebido_Efetiva_Financeiro())
+    End Sub
+
+    ''' <summary>
     ''' Deleting a written sale removes, with the sale, its two items and its search row (which the movement search lists),
     ''' in one save.
     ''' </summary>

@@ -198,6 +198,20 @@ Partial Public Class Classe_Movimento
     End Function
 
     ''' <summary>
+    ''' Whether a save that is no receipt effects the movement's finance: Linha.Total_Recebido takes what its settlement
+    ''' received (Controlador_Formas_Recebimento_Pagamento, holding the movement's accounts as the receipt panel prepares
+    ''' them), and the finance is effected only when the operation effects it on saving and what was received covers the
+    ''' total, as the receipt checks it (Validar_Dados); otherwise the movement is left for its receipt.
+    ''' </summary>
+    Public Function Recebido_Efetiva_Financeiro() As Boolean
+        Dim Formas = Controlador_Formas_Recebimento_Pagamento
+        Linha.Total_Recebido = Formas.Valor_Pago_Recebido_Calculado
+        If Controlador_Operacoes.Linha Is Nothing OrElse
+           Controlador_Operacoes.Linha.Momento_Efetiva_Financeiro <> CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Momento_Efetiva_Financeiro.Sim)) Then Return False
+        Return Formas.Lista_Informacoes_Contas.Count > 0 AndAlso Formas.Valor_Faltante = 0
+    End Function
+
+    ''' <summary>
     ''' Effects what the save left pending and writes the movement: the stock when it is being effected
     ''' (Efetivando_Estoque; Efetiva_Estoque), the financial settlement when it is being effected or changed (its
     ''' forms of receipt written, the movement marked Efetivado_Financeiro). A failure is thrown.
