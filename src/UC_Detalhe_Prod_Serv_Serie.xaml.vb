@@ -342,8 +342,7 @@ Partial Public Class UC_Detalhe_Prod_Serv_Serie
                 ' Each line's failure is caught and collected, so one rejected serial does not
                 ' stop the rest of the file from being imported.
                 Try
-                    Movimento_Item.Controlador_Movimento_Item_Serie.Linha.Serie = _Item_Em_Processamento
-                    Movimento_Item.Controlador_Movimento_Item_Serie.Linha.Ordem_Prod_Serv = Movimento_Item.Linha_Banco_Dados.Ordem
+                    Movimento_Item.Controlador_Movimento_Item_Serie.Localiza(_Item_Em_Processamento, Tela_Entrada)
                     Movimento_Item.Controlador_Movimento_Item_Serie.Linha.Ordem_Funcionario_Alteracao = Usuario_Atual.Instancia.Ordem
                     Movimento_Item.Controlador_Movimento_Item_Serie.Gravar_Linha()
                 Catch ex As Exception
