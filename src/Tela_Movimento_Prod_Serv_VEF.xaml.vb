@@ -577,7 +577,7 @@ Partial Public Class Tela_Movimento_Prod_Serv_VEF
                 Dialogo.Exibir(Tela_Raiz,
                                Tela_em_Si,
                                "Atenção",
-                               "Não foi possível registrar a entrega dos itens.",
+                               Controlador.Mensagem_Erro,
                                , , , ,
                                , , B_Concluir)
 
@@ -588,7 +588,7 @@ Partial Public Class Tela_Movimento_Prod_Serv_VEF
                 Dialogo.Exibir(Tela_Raiz,
                                Tela_em_Si,
                                "Atenção",
-                               "Não foi possível registrar a entrega dos itens.",
+                               Controlador.Mensagem_Erro,
                                , , , ,
                                , , B_Concluir)
 

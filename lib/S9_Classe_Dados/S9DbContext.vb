@@ -127,7 +127,8 @@ Partial Public Class S9DbContext
         "CREATE VIEW View_Funcionarios_Operacoes_Saida AS SELECT R.Ordem, O.Codigo AS Codigo_Operacao, O.Nome AS Nome_Operacao, R.Ordem_Funcionario, R.Ordem_Operacao " &
             "FROM Funcionarios_Operacoes R JOIN Operacoes O ON O.Ordem = R.Ordem_Operacao WHERE O.Entrada_Saida = 'S'",
         "CREATE VIEW View_Entrega_Futura_Historico AS SELECT I.Ordem, CAST(CASE WHEN V.Situacao_VEF = '1' THEN 1 ELSE 0 END AS bit) AS Concluido, " &
-            "CAST(I.Numero_Linha AS nvarchar(10)) AS Numero_Linha, I.Ordem_Cor, I.Ordem_Edicao, I.Ordem_Prod_Serv, I.Ordem_Tamanho, V.Sequencia " &
+            "CAST(I.Numero_Linha AS nvarchar(10)) AS Numero_Linha, I.Ordem_Cor, I.Ordem_Edicao, I.Ordem_Prod_Serv, I.Ordem_Tamanho, V.Sequencia, " &
+            "M.Data, M.Sequencia AS Sequencia_Entrega, I.Quantidade " &
             "FROM View_Movimento_Prod_Serv I JOIN Movimento M ON M.Ordem = I.Ordem_Movimento JOIN Movimento V ON V.Ordem = M.Ordem_Movimento_Referenciado " &
             "WHERE M.Tipo_Operacao IN ('EVF', 'CVE') AND M.Apagado = 0 AND I.Linha_Excluida = 0",
         "CREATE VIEW View_Plano_Contas2 AS SELECT P.Ordem, P.Codigo, P.Nome, U.Nome AS Nome_Plano_Contas1 FROM Plano_Contas2 P LEFT JOIN Plano_Contas1 U ON U.Ordem = P.Ordem_Plano_Contas1",

@@ -55,4 +55,15 @@ Public Class Entrega_VEF_Testes
         Assert.Equal(1D, Partes(Nova))
     End Sub
 
+    ''' <summary>A delivery refused (nothing typed) is not written and tells why, which the screen shows.</summary>
+    <Fact>
+    Public Sub Entrega_Recusada_Diz_O_Motivo()
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Entrega As New Classe_Movimento_Prod_Serv_VEF(True)
+                Assert.False(Entrega.Gravar(0))
+                Assert.Equal("Informe a quantidade de ao menos um item.", Entrega.Mensagem_Erro)
+            End Sub)
+    End Sub
+
 End Class

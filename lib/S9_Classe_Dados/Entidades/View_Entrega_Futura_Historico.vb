@@ -26,6 +26,37 @@ Public Class View_Entrega_Futura_Historico
         End Set
     End Property
 
+    ''' <summary>The delivery's (or cancellation's) date, number and the quantity its item moved.</summary>
+    Private _Data As Date?
+    Public Property Data As Date?
+        Get
+            Return _Data
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data, value)
+        End Set
+    End Property
+
+    Private _Sequencia_Entrega As Integer
+    Public Property Sequencia_Entrega As Integer
+        Get
+            Return _Sequencia_Entrega
+        End Get
+        Set(value As Integer)
+            SetProperty(_Sequencia_Entrega, value)
+        End Set
+    End Property
+
+    Private _Quantidade As Decimal
+    Public Property Quantidade As Decimal
+        Get
+            Return _Quantidade
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Quantidade, value)
+        End Set
+    End Property
+
     Private _Numero_Linha As String
     Public Property Numero_Linha As String
         Get

@@ -260,9 +260,10 @@ Public Class Classe_Movimento_Prod_Serv_VEF
     ''' Records the quantities typed: the sales' items and situations are written, and the movement of the delivery (or
     ''' cancellation), numbered Sequencia (0, or the number of a movement already written: the branch's next number).
     ''' False when nothing was typed, a quantity is more than is still to deliver, the items are of more than one
-    ''' customer, the settings name no operation, or the writing failed.
+    ''' customer, the settings name no operation, or the writing failed; Mensagem_Erro then says why.
     ''' </summary>
     Public Function Gravar(Sequencia As Integer) As Boolean
+        Mensagem_Erro = Nothing
         Try
             Dim Linhas = Partes_Informadas()
             If Linhas.Count = 0 Then Throw New Campo_Obrigatorio_Branco("Quantidade", "Informe a quantidade de ao menos um item.")
@@ -304,9 +305,13 @@ Public Class Classe_Movimento_Prod_Serv_VEF
             End Using
             Return True
         Catch ex As Exception
+            Mensagem_Erro = ex.GetBaseException().Message
             Return False
         End Try
     End Function
+
+    ''' <summary>Why the last Gravar refused or failed (Nothing when it wrote).</summary>
+    Public Property Mensagem_Erro As String
 
     ''' <summary>The lines typed: each item, or each group shared among its items, with a quantity.</summary>
     Private Function Partes_Informadas() As List(Of Parte_Entrega)
