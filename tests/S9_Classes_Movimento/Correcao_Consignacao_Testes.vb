@@ -38,4 +38,33 @@ Public Class Correcao_Consignacao_Testes
         Assert.Equal({"Devolucao True 1", "Efetivacao False 3"}, Documentos.Select(Function(D) D.Documento.ToString() & " " & D.Entrada & " " & D.Quantidades.Single().Value))
     End Sub
 
+    ''' <summary>
+    ''' The period chooses the consignments by their date, each still settled by the returns of all (the oldest first); kept
+    ''' operations, a consignment's withdrawal is lowered by the balance its product held, an item left with nothing leaving it.
+    ''' </summary>
+    <Fact>
+    Public Sub Periodo_Escolhe_As_Consignacoes_E_Mantendo_Operacoes_Retira_O_Saldo()
+        Dim Linha = Function(Sequencia As Integer, Data As Date, Enviado As Decimal) _
+            New Linha_Consignacao_Relatorio With {.Sequencia = Sequencia, .Data = Data, .Ordem_Cli_For = 1, .Ordem_Prod_Serv = 7, .Enviado = Enviado}
+        Dim Devolucao = (1, 7, 0, 0, 0, #5/20/2026#, Classe_Consignacoes_Relatorios.Tipos_Movimento_Consignacao.Devolucao, 2D)
+        Dim Consignados = {Linha(9, #5/10/2026#, 5), Linha(10, #5/20/2026#, 5)}
+        Assert.Equal({"10 5"}, Classe_Correcao_Consignacoes.Montar_Consignacoes(Consignados, {Devolucao}, False, #5/15/2026#).Select(Function(C) C.Sequencia & " " & C.Saldo))
+        Dim Antiga = Classe_Correcao_Consignacoes.Montar_Consignacoes(Consignados, {Devolucao}, False, Nothing, #5/10/2026#).Single()
+        Assert.Equal(3D, Antiga.Saldo)
+
+        Dim Retirada As New Classe_Movimento_Saida_Tela_Saida(True)
+        Retirada.Linha = New S9_Classe_Dados.Movimento
+        For Each Quantidade In {2D, 3D}
+            Dim Item = Retirada.Controlador_Itens.Instanciar_Linha()
+            Item.Linha_Banco_Dados.Ordem_Prod_Serv = 7
+            Item.Quantidade = Quantidade
+            Item.Linha_Banco_Dados.Estoque_Efetivado = Quantidade
+            Retirada.Controlador_Itens.Lista_Adiciona_Linha(Item)
+        Next
+        Classe_Correcao_Consignacoes.Retirar_Saldo(Retirada.Controlador_Itens, Antiga.Itens_Conclusao())
+        Dim Restante = Assert.Single(Retirada.Controlador_Itens.Lista_Sem_Excluidos)
+        Assert.Equal(2D, Restante.Quantidade)
+        Assert.Equal(2D, Restante.Linha_Banco_Dados.Estoque_Efetivado)
+    End Sub
+
 End Class

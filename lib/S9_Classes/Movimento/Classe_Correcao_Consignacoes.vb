@@ -13,10 +13,12 @@ Namespace Outros.Correcao_Erros.Correcao_Consignacoes
     ''' The consignment correction, J043: the consignments of the party chosen, of outputs (Entrada_Saida Saida) or of
     ''' inputs (Entrada) as the consignment report tells them, each with its balance; no data links a return or a sale to
     ''' the consignment it settles, so the party's returns and sales of a product count against its oldest consignments.
-    ''' Localizar reads them (all, or only those with a balance) a page at a time; Marcar_Corrigir marks those of the page
-    ''' still open; Concluir checks the marks and the operations the option chosen needs and, to conclude the marked
-    ''' (Opcao_Retirar_Concluir), writes their balance as the settlement does: what was informed as sold by the
-    ''' effectivation operation, the rest by the return operation.
+    ''' Localizar reads them (all, or only those with a balance; those made in the period given) a page at a time;
+    ''' Marcar_Corrigir marks those of the page still open; Concluir checks the marks and the operations the option chosen
+    ''' needs and does what the option says with the marked ones: deletes their withdrawal of products (Opcao_Retirar),
+    ''' writes their balance as the settlement does, what was informed as sold by the effectivation operation and the rest
+    ''' by the return operation (Opcao_Retirar_Concluir), or concludes them keeping the movements they have, their
+    ''' withdrawal lowered to what came back and was sold (Opcao_Retirar_Mantendo_Todas_Operacoes).
     ''' </summary>
     Public Class Classe_Correcao_Consignacoes
         Inherits BindableBase
@@ -46,6 +48,10 @@ Namespace Outros.Correcao_Erros.Correcao_Consignacoes
 
         Public ReadOnly Property Detalhe_Cli_For As New Detalhes_Sub_Tabela(Of Cli_For)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
         Public ReadOnly Property Opcoes As New Classe_Correcao_Consignacoes_Opcoes
+
+        ''' <summary>The period of the consignments listed (the date of their withdrawal); either end may be left open.</summary>
+        Public Property Data_Inicial As Date?
+        Public Property Data_Final As Date?
 
         Public Property Somente_Saldo_Aberto As Boolean
             Get
@@ -113,8 +119,8 @@ Namespace Outros.Correcao_Erros.Correcao_Consignacoes
             If Recomecar Then
                 Dim Cli_For = Classe_Consignacao_Configuracoes.Ordem(Detalhe_Cli_For)
                 If Cli_For = 0 Then Throw New Campo_Obrigatorio_Branco("Cliente", "O campo 'Cliente' deve ser preenchido.")
-                Dim Lado = Entrada_Saida, Somente_Aberto = Somente_Saldo_Aberto
-                _Consignacoes = Await Task.Run(Function() Ler_Consignacoes(Lado, Cli_For, Somente_Aberto))
+                Dim Lado = Entrada_Saida, Somente_Aberto = Somente_Saldo_Aberto, Inicio = Data_Inicial, Fim = Data_Final
+                _Consignacoes = Await Task.Run(Function() Ler_Consignacoes(Lado, Cli_For, Somente_Aberto, Inicio, Fim))
                 _Ordem_Cli_For = Cli_For
                 _Lado = Lado
             End If
@@ -127,41 +133,43 @@ Namespace Outros.Correcao_Erros.Correcao_Consignacoes
             Envia_Propriedade_Alterada("Ultima_Pagina")
         End Function
 
-        Private Shared Function Ler_Consignacoes(Lado As Enumerador.Tipos_Operacao, Cli_For As Integer, Somente_Aberto As Boolean) As List(Of Linha_Correcao)
+        Private Shared Function Ler_Consignacoes(Lado As Enumerador.Tipos_Operacao, Cli_For As Integer, Somente_Aberto As Boolean, Inicio As Date?, Fim As Date?) As List(Of Linha_Correcao)
             Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
                 Dim Lidos = (From I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking()
                              Join M In Classe_Consignacoes_Relatorios.Movimentos_Consignacao(Contexto.Set(Of Movimento)(), Lado) On I.Ordem_Movimento Equals M.Ordem
                              Where Not I.Linha_Excluida AndAlso Not M.Apagado AndAlso M.Ordem_Cli_For = Cli_For AndAlso I.Ordem_Prod_Serv IsNot Nothing
-                             Select M.Sequencia, M.Data, M.Entrada_Saida, Tipo_Da_Operacao = M.Tipo_Operacao, I.Ordem_Prod_Serv, I.Ordem_Cor, I.Ordem_Tamanho, I.Ordem_Edicao,
+                             Select M.Ordem, M.Sequencia, M.Data, M.Entrada_Saida, Tipo_Da_Operacao = M.Tipo_Operacao, I.Ordem_Prod_Serv, I.Ordem_Cor, I.Ordem_Tamanho, I.Ordem_Edicao,
                                     I.Codigo, I.Nome, I.Quantidade, I.Preco_Unitario).ToList()
                 Dim Movimentos = Lidos.Select(Function(L) (L:=L, Tipo:=Classe_Consignacoes_Relatorios.Tipo_Movimento(Lado, L.Entrada_Saida, L.Tipo_Da_Operacao))).ToList()
                 Dim Consignados = Movimentos.Where(Function(X) X.Tipo = Tipo_Movimento.Consignacao).Select(
                     Function(X) New Linha_Consignacao_Relatorio With {
                         .Ordem_Cli_For = Cli_For, .Ordem_Prod_Serv = X.L.Ordem_Prod_Serv.Value, .Ordem_Cor = X.L.Ordem_Cor, .Ordem_Tamanho = X.L.Ordem_Tamanho,
-                        .Ordem_Edicao = X.L.Ordem_Edicao, .Sequencia = X.L.Sequencia, .Data = X.L.Data, .Codigo = X.L.Codigo, .Produto = X.L.Nome,
+                        .Ordem_Edicao = X.L.Ordem_Edicao, .Sequencia = X.L.Sequencia, .Ordem_Movimento = X.L.Ordem, .Data = X.L.Data, .Codigo = X.L.Codigo, .Produto = X.L.Nome,
                         .Preco_Unitario = X.L.Preco_Unitario, .Enviado = X.L.Quantidade})
                 Dim Acertos = Movimentos.Where(Function(X) X.Tipo = Tipo_Movimento.Devolucao OrElse X.Tipo = Tipo_Movimento.Venda).Select(
                     Function(X) (Cli_For, X.L.Ordem_Prod_Serv.Value, X.L.Ordem_Cor, X.L.Ordem_Tamanho, X.L.Ordem_Edicao, If(X.L.Data, Date.MaxValue), X.Tipo, X.L.Quantidade))
-                Return Montar_Consignacoes(Consignados, Acertos, Somente_Aberto)
+                Return Montar_Consignacoes(Consignados, Acertos, Somente_Aberto, Inicio, Fim)
             End Using
         End Function
 
         ''' <summary>
         ''' The consigned products settled oldest first by the returns and sales given, gathered by consignment (oldest
-        ''' first); only those still holding a balance when Somente_Aberto.
+        ''' first); only those still holding a balance when Somente_Aberto, and those of the period from Inicio to Fim (days,
+        ''' either left open).
         ''' </summary>
         Public Shared Function Montar_Consignacoes(Consignados As IEnumerable(Of Linha_Consignacao_Relatorio),
                                                    Acertos As IEnumerable(Of (Ordem_Cli_For As Integer, Ordem_Prod_Serv As Integer, Ordem_Cor As Integer, Ordem_Tamanho As Integer, Ordem_Edicao As Integer,
                                                                               Data As Date, Tipo As Tipo_Movimento, Quantidade As Decimal)),
-                                                   Somente_Aberto As Boolean) As List(Of Linha_Correcao)
+                                                   Somente_Aberto As Boolean, Optional Inicio As Date? = Nothing, Optional Fim As Date? = Nothing) As List(Of Linha_Correcao)
             Dim Linhas = Consignados.ToList()
             Classe_Consignacoes_Relatorios.Consignacoes_Abertas(Linhas, Acertos)
             Dim Lista = Linhas.GroupBy(Function(L) New With {Key L.Sequencia, Key L.Data}).OrderBy(Function(G) G.Key.Data).ThenBy(Function(G) G.Key.Sequencia).
-                Select(Function(G) New Linha_Correcao With {.Sequencia = G.Key.Sequencia, .Data = G.Key.Data, .Itens = G.ToList()}).ToList()
+                Select(Function(G) New Linha_Correcao With {.Sequencia = G.Key.Sequencia, .Data = G.Key.Data, .Ordem_Movimento = G.First().Ordem_Movimento, .Itens = G.ToList()}).ToList()
             For Each Consignacao In Lista
                 Consignacao.Calcular_Saldo_Consignacoes_Abertas()
             Next
-            Return Lista.Where(Function(C) Not Somente_Aberto OrElse C.Saldo > 0).ToList()
+            Return Lista.Where(Function(C) (Not Somente_Aberto OrElse C.Saldo > 0) AndAlso
+                                   (Not Inicio.HasValue OrElse C.Data >= Inicio.Value.Date) AndAlso (Not Fim.HasValue OrElse C.Data < Fim.Value.Date.AddDays(1))).ToList()
         End Function
 
         ''' <summary>Marks the consignments of the page that still hold a balance.</summary>
@@ -183,15 +191,36 @@ Namespace Outros.Correcao_Erros.Correcao_Consignacoes
         End Sub
 
         ''' <summary>
-        ''' Checks that consignments are marked and that the option chosen has its operations; to conclude the marked
-        ''' (Opcao_Retirar_Concluir), writes the effectivation and return of their balance (Itens_Conclusao) through the
-        ''' settlement's writer, effected in stock as the settlement's settings of the side say, and reads them again.
+        ''' Checks that consignments are marked, that an option was chosen and that it has its operations, does what the
+        ''' option says with the marked consignments and reads them again: Opcao_Retirar deletes their withdrawals of
+        ''' products (each movement with what its save wrote); Opcao_Retirar_Mantendo_Todas_Operacoes lowers each
+        ''' withdrawal's products by the balance they held when read, keeping every movement; Opcao_Retirar_Concluir
+        ''' writes the effectivation and return of their balance (Itens_Conclusao) through the settlement's writer,
+        ''' effected in stock as the settlement's settings of the side say.
         ''' </summary>
         Public Async Function Concluir() As Task
             If Not _Consignacoes.Any(Function(C) C.Marcado) Then Throw New Campo_Incorreto("Marcar", "Nenhuma consignação foi marcada.")
+            If Not (Opcao_Retirar OrElse Opcao_Retirar_Concluir OrElse Opcao_Retirar_Mantendo_Todas_Operacoes) Then
+                Throw New Campo_Obrigatorio_Branco("Opção", "Escolha o que fazer com as consignações marcadas.")
+            End If
             Verificar_Obrigatoriedade_Operacoes()
-            If Not Opcao_Retirar_Concluir Then Exit Function
-            Dim Itens = _Consignacoes.Where(Function(C) C.Marcado).SelectMany(Function(C) C.Itens_Conclusao()).ToList()
+            Dim Marcadas = _Consignacoes.Where(Function(C) C.Marcado).ToList()
+            If Opcao_Retirar OrElse Opcao_Retirar_Mantendo_Todas_Operacoes Then
+                For Each Consignacao In Marcadas
+                    Dim Retirada As Classe_Movimento = If(_Lado = Enumerador.Tipos_Operacao.Entrada, New Classe_Movimento_Entrada_Tela_Entrada, CType(New Classe_Movimento_Saida_Tela_Saida, Classe_Movimento))
+                    If Not Retirada.Acha1(CLng(Consignacao.Ordem_Movimento)) Then Continue For
+                    If Opcao_Retirar Then
+                        Retirada.Apagar_Linha()
+                    Else
+                        Retirar_Saldo(Retirada.Controlador_Itens, Consignacao.Itens_Conclusao())
+                        Retirada.Calcula_Campos_Totalizadores(Nothing)
+                        Retirada.Gravar()
+                    End If
+                Next
+                Await Localizar(_Pagina_Atual, True)
+                Exit Function
+            End If
+            Dim Itens = Marcadas.SelectMany(Function(C) C.Itens_Conclusao()).ToList()
             If Itens.Count = 0 Then Exit Function
             Dim Configuracoes As New Classe_Consignacao_Configuracoes(_Lado)
             Dim Operacoes As New Dictionary(Of Classe_Consignacao.Documento_Acerto, (Ordem As Integer, Campo As String, Efetivar As Boolean)) From {
@@ -200,6 +229,26 @@ Namespace Outros.Correcao_Erros.Correcao_Consignacoes
             Classe_Consignacao.Gravar_Acerto(_Lado, _Ordem_Cli_For, Date.Today, Itens, Operacoes, 0)
             Await Localizar(_Pagina_Atual, True)
         End Function
+
+        ''' <summary>
+        ''' Takes out of a withdrawal's items the balance each product held (Saldos: Quantidade_Saldo, by product, colour, size
+        ''' and edition), the first items first, so that the withdrawal leaves only what came back and was sold; an item
+        ''' counting in the stock keeps counting its new quantity, and one left with nothing leaves the withdrawal.
+        ''' </summary>
+        Public Shared Sub Retirar_Saldo(Itens As Classe_Movimento_Item, Saldos As IEnumerable(Of Consignacao_AcertoDetalhe))
+            For Each Saldo In Saldos
+                Dim Resta = Saldo.Quantidade_Saldo
+                For Each Item In Itens.Lista_Sem_Excluidos.Where(Function(I) I.Linha_Banco_Dados.Ordem_Prod_Serv = Saldo.Ordem_Prod_Serv AndAlso I.Linha_Banco_Dados.Ordem_Cor = Saldo.Ordem_Cor AndAlso
+                                                  I.Linha_Banco_Dados.Ordem_Tamanho = Saldo.Ordem_Tamanho AndAlso I.Linha_Banco_Dados.Ordem_Edicao = Saldo.Ordem_Edicao)
+                    Dim Parte = Math.Min(Resta, Item.Quantidade)
+                    Item.Quantidade -= Parte
+                    If Item.Linha_Banco_Dados.Estoque_Efetivado <> 0 Then Item.Linha_Banco_Dados.Estoque_Efetivado = Item.Quantidade
+                    If Item.Quantidade = 0 Then Itens.Marca_Linha_Excluida(Item)
+                    Resta -= Parte
+                    If Resta <= 0 Then Exit For
+                Next
+            Next
+        End Sub
 
     End Class
 

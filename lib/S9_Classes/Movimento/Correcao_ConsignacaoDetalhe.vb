@@ -15,6 +15,8 @@ Namespace Outros.Correcao_Erros.Correcao_Consignacoes.Detalhe
         Private _Lidos As Dictionary(Of Linha_Consignacao_Relatorio, (Devolvido As Decimal, Vendido As Decimal))
 
         Public Property Sequencia As Integer
+        ''' <summary>The key of the consignment's movement (the withdrawal of the products).</summary>
+        Public Property Ordem_Movimento As Integer
         Public Property Data As Date?
         Public Property Itens As New List(Of Linha_Consignacao_Relatorio)
 

@@ -12,6 +12,8 @@ Public Class Linha_Consignacao_Relatorio
     Public Property Ordem_Edicao As Integer
 
     Public Property Sequencia As Integer
+    ''' <summary>The key of the consignment's movement.</summary>
+    Public Property Ordem_Movimento As Integer
     Public Property Data As Date?
     Public Property Proximo_Acerto As Date?
     Public Property Cli_For As String = ""
