@@ -691,7 +691,7 @@ Public MustInherit Class Classe_Movimento
         Movimento_Alterado = False
     End Sub
 
-    ''' <summary>Reads the movement with its items and fiscal documents.</summary>
+    ''' <summary>Reads the movement with its items and fiscal documents, its operation and its customer or supplier (Controlador_Cli_For).</summary>
     Public Overrides Function Acha1(Ordem As Long, Optional Incluir As String() = Nothing, Optional Novo_Contexto As Boolean = False) As Boolean
         If Not MyBase.Acha1(Ordem, Incluir, Novo_Contexto) Then Return False
         _Controlador_DAV = Nothing
@@ -703,6 +703,9 @@ Public MustInherit Class Classe_Movimento
         ' current employee takes it now when it was free, or waits in its queue.
         Controlador_Checkout.Tomar_Movimento(Linha.Ordem)
         Ler_Operacao_Pesquisa()
+        If Linha.Ordem_Cli_For <> 0 AndAlso (Controlador_Cli_For.Linha Is Nothing OrElse Controlador_Cli_For.Linha.Ordem <> Linha.Ordem_Cli_For) Then
+            Controlador_Cli_For.Acha1_Movimento_Ordem(Linha.Ordem_Cli_For)
+        End If
         Guardar_Linha_Original()
         If Linha.Ordem_Filial <> 0 AndAlso Controlador_Operacoes IsNot Nothing Then RaiseEvent Concluiu_Acha1_Operacao()
         Movimento_Alterado = False
