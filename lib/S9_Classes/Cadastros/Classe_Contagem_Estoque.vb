@@ -298,7 +298,8 @@ Public Class Classe_Contagem_Estoque
 
     ''' <summary>
     ''' Writes the differences of the count into the stock of the branch (an entry movement with the quantities counted
-    ''' above the stock, an exit one with those below, their items' stock effected) and concludes the count;
+    ''' above the stock, an exit one with those below, their items' stock effected, each of the kind of a stock adjustment:
+    ''' Operacao_Entrada.Inventario, Operacao_Saida.SAIDA_AJUSTE_ESTOQUE) and concludes the count;
     ''' Quantidade_Diferencas tells how many items had a difference.
     ''' </summary>
     Public Function Acertar_Estoque() As Task
@@ -316,6 +317,7 @@ Public Class Classe_Contagem_Estoque
                                     Dim Operacao = If(Entrada, Tipos_Operacao.Entrada, Tipos_Operacao.Saida)
                                     Dim Movimento As New Movimento With {.Ordem_Filial = Contagem.Ordem_Filial, .Data = Date.Today, .Efetivado_Estoque = True,
                                                                          .Entrada_Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Operacao)),
+                                                                         .Tipo_Operacao = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(If(Entrada, CType(Operacao_Entrada.Inventario, [Enum]), Operacao_Saida.SAIDA_AJUSTE_ESTOQUE))),
                                                                          .Observacao = "Acerto da contagem de estoque " & Contagem.Numero & " - " & Contagem.Descricao}
                                     Contexto.Set(Of Movimento)().Add(Movimento)
                                     Contexto.SaveChanges()

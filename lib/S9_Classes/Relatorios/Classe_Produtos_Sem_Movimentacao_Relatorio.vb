@@ -450,7 +450,7 @@ Public Class Classe_Produtos_Sem_Movimentacao_Relatorio
                                 Group Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem Into Os = Group
                                 From O In Os.DefaultIfEmpty()
                                 Where Not I.Linha_Excluida AndAlso M.Ordem_Filial = Filial AndAlso Not M.Apagado AndAlso I.Ordem_Prod_Serv.HasValue
-                                Select I.Ordem_Prod_Serv, I.Quantidade, I.Estoque_Efetivado, M.Entrada_Saida, M.Data, O.Tipo
+                                Select I.Ordem_Prod_Serv, I.Quantidade, I.Estoque_Efetivado, M.Entrada_Saida, M.Data, Tipo = If(O Is Nothing, V.Tipo, O.Tipo)
                     Dim Movimentados = New HashSet(Of Integer)(
                         (From X In Itens
                          Where X.Data >= Inicio AndAlso X.Data < Fim AndAlso
