@@ -9,7 +9,8 @@ Imports S9_Classe_Dados
 ''' Runs the program's own data access with no server: while it is in use, a connection to the server "sem_servidor"
 ''' (Conexao) is taken as open and its database as existing; every query Entity Framework sends on it is kept in
 ''' Comandos, as SQL Server would get it (its values in Valores: an insert's by column, with the new key as Ordem), and
-''' answered with no rows; a save's row inserted gets a new key, the others are taken as written.
+''' answered with no rows (a query of one table given rows in Linhas, with all of them, whatever it filters); a save's
+''' row inserted gets a new key, the others are taken as written.
 ''' </summary>
 Public Class Sem_Servidor
     Implements IDbConnectionInterceptor, IDbCommandInterceptor, IDbTransactionInterceptor, IDisposable
@@ -33,6 +34,8 @@ Public Class Sem_Servidor
 
     Public ReadOnly Property Comandos As New List(Of String)
     Public ReadOnly Property Valores As New List(Of Dictionary(Of String, Object))
+    ''' <summary>The rows the server holds, by table.</summary>
+    Public Property Linhas As New Dictionary(Of String, IEnumerable)
     Private _Ultima_Chave As Integer
 
     Public Sub New()
@@ -82,9 +85,27 @@ Public Class Sem_Servidor
         ElseIf Sql.StartsWith("SELECT " & vbCrLf & "    [GroupBy1].[A1] AS [C1]") Then
             Tabela.Columns.Add("C1")
             Tabela.Rows.Add(DBNull.Value)
+        Else
+            Dim Lida = Regex.Match(Sql, "FROM \[dbo\]\.\[(\w+)\] AS \[Extent1\]")
+            If Lida.Success AndAlso Not Sql.Contains(" JOIN ") AndAlso Linhas.ContainsKey(Lida.Groups(1).Value) Then Preencher(Tabela, Sql, Linhas(Lida.Groups(1).Value).Cast(Of Object)().ToList())
         End If
         Return Tabela.CreateDataReader()
     End Function
+
+    ''' <summary>The rows in the columns the query selects, each from the row's property of its name (one EF names itself, 1).</summary>
+    Private Shared Sub Preencher(Tabela As DataTable, Sql As String, Dados As List(Of Object))
+        If Dados.Count = 0 Then Exit Sub
+        Dim Colunas As New List(Of Reflection.PropertyInfo)
+        For Each Nome In Regex.Matches(Sql.Substring(0, Sql.IndexOf("FROM ")), "AS \[(\w+)\]").Cast(Of Match)().Select(Function(C) C.Groups(1).Value)
+            Dim Propriedade = Dados(0).GetType().GetProperty(Nome)
+            Dim Tipo = If(Propriedade Is Nothing, GetType(Integer), Propriedade.PropertyType)
+            Tabela.Columns.Add(Nome, If(Nullable.GetUnderlyingType(Tipo), Tipo))
+            Colunas.Add(Propriedade)
+        Next
+        For Each Linha In Dados
+            Tabela.Rows.Add(Colunas.Select(Function(C) If(C Is Nothing, 1, If(C.GetValue(Linha), DBNull.Value))).ToArray())
+        Next
+    End Sub
 
     ''' <summary>The check that the database exists.</summary>
     Public Sub ScalarExecuting(command As DbCommand, interceptionContext As DbCommandInterceptionContext(Of Object)) Implements IDbCommandInterceptor.ScalarExecuting

@@ -132,4 +132,21 @@ Public Class Hub_ProdServ_Testes
         Assert.Equal({2D, 1D, 1.5D, 1D}, Lidas.Select(Function(L) L.Value).ToArray())
     End Sub
 
+    ''' <summary>
+    ''' Code 999, of no product, typed on the count's keyboard: the lookup leaves an empty product, and the count of its
+    ''' quantity (the call the screen guards) refuses it on the code box (Produto) with its message (the list of codes
+    ''' refused, which needs WPF's dispatcher, left out).
+    ''' </summary>
+    <Fact>
+    Public Sub Codigo_Sem_Produto_Na_Contagem_E_Recusado_No_Campo_Do_Codigo()
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Contagem As New Classe_Contagem_Estoque_Produtos(4) With {.Parar_Erro = True}
+                Contagem.Acha_Produto("999")
+                Assert.Equal(0, Contagem.Produto_Atual.Ordem)
+                Dim Recusa = Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Contagem.Carrega_Qtde_Teclado())
+                Assert.Equal({"Produto", "Produto não encontrado: 999."}, {Recusa.Nome_Campo, Recusa.Message})
+            End Sub)
+    End Sub
+
 End Class

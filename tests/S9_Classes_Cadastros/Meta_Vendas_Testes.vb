@@ -4,6 +4,23 @@ Imports Xunit
 
 Public Class Meta_Vendas_Testes
 
+    ''' <summary>Two goals in a row, the second after Novo, are each saved with the current branch.</summary>
+    <Fact>
+    Public Sub Duas_Metas_Seguidas_Sao_Gravadas_Com_A_Filial_Atual()
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Metas As New Classe_Meta_Vendas
+                For Each Mes In {1, 2}
+                    Metas.Nova_Linha()
+                    Metas.Linha.Descricao = "Meta " & Mes
+                    Metas.Periodo_Inicio = New Date(2026, Mes, 1)
+                    Metas.Periodo_Fim = New Date(2026, Mes, 28)
+                    Metas.Gravar_Linha()
+                    Assert.Equal(3, Metas.Linha.Ordem_Filial)
+                Next
+            End Sub)
+    End Sub
+
     <Fact>
     Public Sub Reajuste_das_metas_aumenta_ou_diminui_pelo_percentual_e_exige_tipo_e_percentual()
         Dim Editar As New Classe_Meta_Vendas_Editar With {.Tipo_Alteracao = Classe_Meta_Vendas_Editar.Aumentar, .Valor_Alteracao = 10}

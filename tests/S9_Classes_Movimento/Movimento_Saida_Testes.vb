@@ -286,4 +286,51 @@ Public Class Movimento_Saida_Testes
                      Servidor.Comandos.Where(Function(C) C.StartsWith("DELETE")).Select(Tabela).OrderBy(Function(T) T))
     End Sub
 
+    ''' <summary>
+    ''' The next sale of a screen starts with no settlement: not the 50,20 in cash, the key or the card slip of the sale
+    ''' before; and a sale read without one (the cashier's next receipt) holds none, so its receipt writes its own.
+    ''' </summary>
+    <Fact>
+    Public Sub Cada_Venda_Da_Tela_Comeca_Da_Sua_Propria_Baixa()
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Venda As New Classe_Movimento_Saida_Tela_Saida(True)
+                Venda.Nova_Linha()
+                Dim Baixa = Venda.Controlador_Formas_Recebimento_Pagamento
+                For Each Proxima As Action In {Sub() Venda.Nova_Linha(), Sub() Assert.False(Baixa.Acha1(7))}
+                    Baixa.Linha.Ordem = 9
+                    Baixa.Linha.Dinheiro_Valor = 50.2D
+                    Baixa.Controlador_Cartoes.Lista_Formas_Contas.Add(New Financeiro_Formas_Recebimento_Pagamento_Contas_v2 With {.Valor = 10D})
+                    Proxima()
+                    Assert.Same(Baixa, Venda.Controlador_Formas_Recebimento_Pagamento)
+                    Assert.Equal({0D, 0D}, {Baixa.Linha.Ordem, Baixa.Valor_Pago_Recebido_Calculado})
+                    Assert.Equal(3, Baixa.Linha.Ordem_Filial)
+                Next
+            End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' After a consumer note read with its sale (note 101, model 02), a new sale starts with no documents: its consumer
+    ''' note is a new one, not 101's row.
+    ''' </summary>
+    <Fact>
+    Public Sub Venda_Nova_Nao_Toma_A_Nota_Ao_Consumidor_Da_Venda_Lida()
+        Dim Nota_101 As New Movimento_Documentos_Fiscais With {.Ordem = 4, .Ordem_Movimento = 1, .Modelo = "02", .Numero = "101"}
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Venda As New Classe_Movimento_Saida_Tela_Saida(True)
+                Venda.Nova_Linha()
+                Dim Documentos = Venda.Controlador_Documentos_Fiscais
+                Documentos.Pesquisar(1)
+                Documentos.Inicializa_Nota_Consumidor()
+                Assert.Equal(4, Documentos.Nota_Consumidor.Ordem)
+
+                Venda.Nova_Linha()
+                Assert.Null(Documentos.Nota_Consumidor)
+                Documentos.Inicializa_Nota_Consumidor()
+                Assert.Equal(0, Documentos.Nota_Consumidor.Ordem)
+                Assert.Null(Documentos.Nota_Consumidor.Numero)
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Movimento_Documentos_Fiscais", {Nota_101}}})
+    End Sub
+
 End Class

@@ -167,14 +167,17 @@ Public Class Classe_Contagem_Estoque_Produtos
         Inicia_Lista_Nao_Editavel(Itens_Da_Contagem(Contexto_Lista, Ordem_Contagem))
     End Sub
 
-    ''' <summary>Finds the product of the code read (a grid or edition product without its item is marked for the screen to ask it).</summary>
+    ''' <summary>
+    ''' Finds the product of the code read (a grid or edition product without its item is marked for the screen to ask it);
+    ''' a code of no product leaves an empty product of that code, which Carrega_Qtde_Teclado refuses.
+    ''' </summary>
     Public Sub Acha_Produto(Codigo As String)
         Dim Achado = Funcoes_Util_Dados.Encontra_Produto(Codigo, 0, True, True)
         Mostra_Msg_Grade = False
         Mostra_Msg_Edicao = False
         If Not Achado.Existe Then
-            Produto_Atual = New View_Prod_Serv_Resumido_Saida
-            Throw New Exception("Produto não encontrado: " & Codigo & ".")
+            Produto_Atual = New View_Prod_Serv_Resumido_Saida With {.Codigo = Codigo}
+            Exit Sub
         End If
         Produto_Atual = New View_Prod_Serv_Resumido_Saida With {.Ordem = Achado.Ordem, .Codigo = Achado.Codigo, .Nome = Achado.Nome, .Tipo = Achado.Tipo,
                                                                .Ordem_Cor = Achado.Ordem_Cor, .Ordem_Tamanho = Achado.Ordem_Tamanho, .Ordem_Edicao = Achado.Ordem_Edicao,
@@ -198,12 +201,13 @@ Public Class Classe_Contagem_Estoque_Produtos
 
     ''' <summary>
     ''' Adds the quantity (Qtde; one unit for a series) of the product read (Produto, or Produto_Atual) to its item of the
-    ''' count with the lot or series given, and writes it; a product the count lacks or a series already counted is
-    ''' refused (and listed in Lista_Produtos_Erros unless Parar_Erro).
+    ''' count with the lot or series given, and writes it; a code of no product (Campo_Obrigatorio_Branco of Produto), a
+    ''' product the count lacks or a series already counted is refused (and listed in Lista_Produtos_Erros unless Parar_Erro).
     ''' </summary>
     Public Sub Carrega_Qtde_Teclado(Optional Produto As View_Prod_Serv_Resumido_Saida = Nothing, Optional Despachante As Dispatcher = Nothing, Optional Por_Serie As Boolean = False)
         Dim Lido = If(Produto, Produto_Atual)
         Try
+            If Lido.Ordem = 0 Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Produto", "Produto não encontrado: " & Lido.Codigo & ".")
             Dim Item = Item_Do_Produto(Itens, Lido)
             If Item Is Nothing Then Throw New Exception("O produto " & Lido.Codigo & " não faz parte desta contagem.")
             Dim Quantidade = If(Por_Serie OrElse Not String.IsNullOrWhiteSpace(Serie), 1D, Qtde)

@@ -158,6 +158,7 @@ Public Class Classe_Meta_Vendas
     Public Overrides Sub Nova_Linha()
         MyBase.Nova_Linha()
         Detalhe_Filial.Valor_Salvar = Ambiente.Filial_Atual.Instancia.Ordem
+        Linha.Ordem_Filial = CInt(Ambiente.Filial_Atual.Instancia.Ordem)
         If _Carregar_Metas_Funcionarios Then Controlador_Meta_Funcionario.Pesquisar(0)
         Atualizar_Estado()
     End Sub

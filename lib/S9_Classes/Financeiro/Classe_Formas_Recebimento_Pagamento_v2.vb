@@ -913,13 +913,16 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
 
     ''' <summary>
     ''' Reads the settlement of the movement Ordem_Movimento: its amounts and charges, and its cheques, card slips and
-    ''' installments back into the sub-controllers. False when the movement has none.
+    ''' installments back into the sub-controllers. False when the movement has none, the settlement then empty (Nova_Linha).
     ''' </summary>
     Public Function Acha1(Ordem_Movimento As Integer) As Boolean
         Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Registro = Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().AsNoTracking().Where(Function(R) R.Ordem_Movimento = Ordem_Movimento).
                 OrderByDescending(Function(R) R.Ordem).FirstOrDefault()
-            If Registro Is Nothing Then Return False
+            If Registro Is Nothing Then
+                Nova_Linha()
+                Return False
+            End If
             Dim Ordem_Registro = Registro.Ordem
             Dim Formas = Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2)().AsNoTracking().
                 Where(Function(F) F.Ordem_Formas_Recebimento_Pagamento = Ordem_Registro).OrderBy(Function(F) F.Numero_Parcela).ToList()
@@ -949,6 +952,20 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     End Function
 
     ''' <summary>
+    ''' Empties the settlement, as for a movement that has none: nothing paid, no charges, no cheques, card slips or
+    ''' installments, of the same branch and kind (the register and person chosen are kept).
+    ''' </summary>
+    Public Sub Nova_Linha()
+        _Linha = New Financeiro_Formas_Recebimento_Pagamento_v2 With {.Ordem_Filial = _Linha.Ordem_Filial, .Pagar_Receber = _Linha.Pagar_Receber}
+        _Juros = 0D : _Multa = 0D : _Desconto = 0D : _Ajuste = 0D
+        Controlador_Cheques.Lista_Formas_Contas.Clear()
+        Controlador_Cartoes.Lista_Formas_Contas.Clear()
+        Controlador_Parcelamento.Lista_Formas_Contas.Clear()
+        _Ocorreu_Alteracao = False
+        Envia_Propriedade_Alterada("")
+    End Sub
+
+    ''' <summary>
     ''' Receives the settlement confirmed for the movement it was opened for (Linha.Ordem_Movimento, else the exit of
     ''' the branch of Sequencia_Movimento_Primario still waiting for its payment): writes it as that movement's
     ''' settlement, marks the movement's financial part effected and releases it from the cashier who held it; each
@@ -969,6 +986,9 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
                 If Recebido IsNot Nothing Then
                     Recebido.Efetivado_Financeiro = True
                     Recebido.Ordem_Funcionario_Checkout = 0
+                    ' The cashier's list and the movement searches read it from the movement's search row.
+                    Dim Pesquisa = Contexto.Set(Of View_Movimento_Pesquisa)().Find(Ordem_Movimento)
+                    If Pesquisa IsNot Nothing Then Pesquisa.Financeiro_Efetivado = True
                     Contexto.SaveChanges()
                 End If
             End Using

@@ -677,13 +677,18 @@ Public MustInherit Class Classe_Movimento
 #End Region
 
 #Region "Linha"
-    ''' <summary>A new movement of the current branch, dated today, with no items.</summary>
+    ''' <summary>A new movement of the current branch, dated today, with no items, fiscal documents or settlement.</summary>
     Public Overrides Sub Nova_Linha()
         MyBase.Nova_Linha()
         If Ambiente.Filial_Atual.Instancia IsNot Nothing Then Linha.Ordem_Filial = CInt(Ambiente.Filial_Atual.Instancia.Ordem)
         Linha.Data = Date.Today
         _Controlador_DAV = Nothing
-        If _Controlador_Documentos_Fiscais IsNot Nothing Then _Controlador_Documentos_Fiscais.Linha = New Movimento_Documentos_Fiscais
+        If _Controlador_Documentos_Fiscais IsNot Nothing Then
+            _Controlador_Documentos_Fiscais.Linha = New Movimento_Documentos_Fiscais
+            _Controlador_Documentos_Fiscais.Inicia_Lista_Nao_Editavel(Of Movimento_Documentos_Fiscais)()
+            _Controlador_Documentos_Fiscais.Nota_Consumidor = Nothing
+        End If
+        If _Controlador_Formas_Recebimento_Pagamento IsNot Nothing Then _Controlador_Formas_Recebimento_Pagamento.Nova_Linha()
         Linha.Entrada_Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Entrada_Saida_Enum))
         If _Controlador_Operacoes IsNot Nothing AndAlso _Controlador_Operacoes.Linha IsNot Nothing Then Linha.Tipo_Operacao = _Controlador_Operacoes.Linha.Tipo
         Controlador_Itens.Controlador_Movimento = Me
@@ -691,10 +696,14 @@ Public MustInherit Class Classe_Movimento
         Movimento_Alterado = False
     End Sub
 
-    ''' <summary>Reads the movement with its items and fiscal documents, its operation and its customer or supplier (Controlador_Cli_For).</summary>
+    ''' <summary>
+    ''' Reads the movement with its items and fiscal documents, its operation and its customer or supplier (Controlador_Cli_For);
+    ''' a settlement already held takes the movement's own (Controlador_Formas_Recebimento_Pagamento.Acha1).
+    ''' </summary>
     Public Overrides Function Acha1(Ordem As Long, Optional Incluir As String() = Nothing, Optional Novo_Contexto As Boolean = False) As Boolean
         If Not MyBase.Acha1(Ordem, Incluir, Novo_Contexto) Then Return False
         _Controlador_DAV = Nothing
+        If _Controlador_Formas_Recebimento_Pagamento IsNot Nothing Then _Controlador_Formas_Recebimento_Pagamento.Acha1(Linha.Ordem)
         Controlador_Itens.Controlador_Movimento = Me
         Controlador_Itens.Pesquisar()
         Controlador_Documentos_Fiscais.Pesquisar(Linha.Ordem)

@@ -456,16 +456,17 @@ Public MustInherit Class Classe_Movimento_Item
     ''' for a serial number; nothing once the item is deleted or its stock undone), so the lot and serial searches and reports
     ''' find them; those the written items have are read first. A serial number whose item starts or stops counting is marked
     ''' as the stock moves (Prod_Serv_Serie.Disponivel): an exit takes it, an entry (a return) makes it available again, and
-    ''' undoing either does the opposite.
+    ''' undoing either does the opposite. Itens: the item rows marked (all the movement's by default).
     ''' </summary>
-    Private Sub Marcar_Lotes_Series(Contexto As S9DbContext)
+    Friend Sub Marcar_Lotes_Series(Contexto As S9DbContext, Optional Itens As IEnumerable(Of View_Movimento_Prod_Serv) = Nothing)
         Dim Entrada = Movimento_De_Entrada
-        Dim Gravados = _Lista.Select(Function(I) I.Linha_Banco_Dados.Ordem).Where(Function(Ordem) Ordem <> 0).ToList()
+        Itens = If(Itens, _Lista.Select(Function(I) I.Linha_Banco_Dados)).ToList()
+        Dim Gravados = Itens.Select(Function(I) I.Ordem).Where(Function(Ordem) Ordem <> 0).ToList()
         If Gravados.Count > 0 Then
             Contexto.Set(Of View_Movimento_Prod_Serv_Lote)().Where(Function(L) Gravados.Contains(L.Ordem_Movimento_Prod_Serv)).Load()
             Contexto.Set(Of View_Movimento_Prod_Serv_Serie)().Where(Function(S) Gravados.Contains(S.Ordem_Movimento_Prod_Serv)).Load()
         End If
-        For Each Item In _Lista.Select(Function(I) I.Linha_Banco_Dados)
+        For Each Item In Itens
             Dim Conta = Not Item.Linha_Excluida AndAlso Item.Estoque_Efetivado <> 0
             For Each Lote In Item.NView_Movimento_Prod_Serv_Lote
                 Lote.Estoque_Efetivado = If(Conta, Lote.Quantidade_Itens, 0D)

@@ -17,8 +17,9 @@ Public Class Estoque_Det
     End Sub
 
     ''' <summary>
-    ''' Writes the item's stock effect, and marks its movement's stock effected (Efetivado_Estoque); an item not yet
-    ''' written is written with its movement.
+    ''' Writes the item's stock effect with its lots and serial numbers marked as a movement's save marks them
+    ''' (Controlador_Itens.Marcar_Lotes_Series), and marks its movement's stock effected (Efetivado_Estoque); an item not
+    ''' yet written is written with its movement.
     ''' </summary>
     Public Sub Salva()
         Dim Linha_Item = _Item.Linha_Banco_Dados
@@ -36,6 +37,7 @@ Public Class Estoque_Det
             Dim Ordem_Movimento = Gravado.Ordem_Movimento
             Dim Movimento = Contexto.Set(Of Movimento)().FirstOrDefault(Function(M) M.Ordem = Ordem_Movimento)
             If Movimento IsNot Nothing Then Movimento.Efetivado_Estoque = True
+            _Movimento.Controlador_Itens.Marcar_Lotes_Series(Contexto, {Gravado})
             Contexto.SaveChanges()
         End Using
         Dim Alterado = _Movimento.Movimento_Alterado
