@@ -346,6 +346,10 @@ Partial Public Class Tela_Financeiro_Minha_Lista_Desconto_Cheques_Duplicatas
 
 
     Private Sub _Tela_Desconto_Confirmou() Handles _Tela_Desconto.Confirmou
+        ' Each discount is settled anew, with only its own titles and the charges as its discount: a second discount on
+        ' the screen, or this one confirmed again, carries nothing of an earlier settlement.
+        Me.Controlador_Dados.Preparar_Recebimento(Me.Controlador.Lista_Selecionados)
+
         ' Desabilita_Buscas is raised while Valor_Salvar, Valor_Chave and Valor_Detalhe are copied
         ' from the discount step, and lowered afterwards. Keep the three copies inside that
         ' bracket.
@@ -366,11 +370,8 @@ Partial Public Class Tela_Financeiro_Minha_Lista_Desconto_Cheques_Duplicatas
         Me._Formas_Recebimento = New ReceiptPaymentScreen(Me.Controlador_Dados.Formas_Recebimento_Pagamento,
                                                           Nothing,
                                                           Nothing)
-        Me._Formas_Recebimento.Controlador.Insere_Conta_Forma_Pagamento(Me.Controlador.Lista_Selecionados)
         ' The fee in reais set on the discount screen becomes the payment discount. The next line
         ' locks it so the payment screen cannot change it.
-        Me._Formas_Recebimento.Controlador.Desconto = Me.Controlador_Dados.Valor_Taxa_Reais
-
         Me._Formas_Recebimento.Controlador.Configuracoes.Permite_Alterar_Desconto = False
         Me._Formas_Recebimento.Controlador.Configuracoes.Permite_Conta_Caderno = False
         Me._Formas_Recebimento.Controlador.Configuracoes.Permite_Recebimento_Parcial = False

@@ -145,6 +145,8 @@ Partial Public Class Tela_Financeiro_Minha_Lista_Devolucao_Depositados
         Filtro_Busca.Permite_Forma_Grupo_Cartoes = False
         Filtro_Busca.Permite_Forma_Grupo_Parcelamentos = False
         Filtro_Busca.Exibir_Situacoes = False
+        ' With the situations hidden, the search takes the cheques this screen returns: the deposited ones.
+        Filtro_Busca.Controlador.Pesquisa_Filtro.Situacao_Depositado = True
 
         ' In this mode the branch and bank become required. The bank check is forced on and
         ' locked, and the filter settings are always shown.

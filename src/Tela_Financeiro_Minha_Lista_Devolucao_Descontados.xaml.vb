@@ -248,6 +248,10 @@ Public Class Tela_Financeiro_Minha_Lista_Devolucao_Descontados
     Protected Overrides Sub Configurar_Filtro(Filtro_Busca As AccountsSearchScreen)
         Filtro_Busca.Permite_Forma_Grupo_Cartoes = False
         Filtro_Busca.Exibir_Situacoes = False
+        ' With the situations hidden, the search takes the titles this screen returns: discounted and still open
+        ' (not written off), or in custody.
+        Filtro_Busca.Controlador.Pesquisa_Filtro.Situacao_Descontado = True
+        Filtro_Busca.Controlador.Pesquisa_Filtro.Situacao_Custodiado = True
         With Filtro_Busca.Controlador.Pesquisa_Filtro.Controlador_Financeiro_Contas_Filtros_Configuracoes
             .Campos_Remover.Add(Enumerador.Financeiro.Itens_Filtro_Pesquisa.Nota_Fiscal)
             .Campos_Remover.Add(Enumerador.Financeiro.Itens_Filtro_Pesquisa.Caixa)

@@ -198,6 +198,8 @@ Public Class Tela_Minha_Lista_Baixa_Descontados
         Filtro_Busca.Permite_Somente_Renegociados = False
         Filtro_Busca.Exibir_Situacoes = False
         Filtro_Busca.Permite_Alterar_Situacoes = False
+        ' The search takes the titles this screen writes off: discounted and not written off yet.
+        Filtro_Busca.Controlador.Pesquisa_Filtro.Situacao_Descontado = True
 
         'Obtem o filtro
         With Filtro_Busca.Controlador.Pesquisa_Filtro.Controlador_Financeiro_Contas_Filtros_Configuracoes

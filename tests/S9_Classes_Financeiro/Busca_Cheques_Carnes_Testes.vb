@@ -1,3 +1,5 @@
+Imports System.Text.RegularExpressions
+Imports S9_Ambiente.Enumerador.Financeiro
 Imports S9_Classe_Dados
 Imports S9_Classes
 Imports Xunit
@@ -15,6 +17,28 @@ Public Class Busca_Cheques_Carnes_Testes
         Filtro.Lista_Cheques_Carnes.AddRange({Chave, "15"})
 
         Assert.Equal({2, 15}, Filtro.Aplicar(Contas).Select(Function(C) C.Ordem).OrderBy(Function(O) O).ToArray())
+    End Sub
+
+    ''' <summary>
+    ''' The returns and the write-off hide the situation boxes and tick the situations of the titles they take: the
+    ''' search's box of each is bound to the filter, which counts it as a situation ticked and searches its titles.
+    ''' </summary>
+    <Fact>
+    Public Sub Caixas_Das_Situacoes_Dos_Titulos_No_Banco_Buscam_Os_Seus()
+        Dim Xaml = IO.File.ReadAllText(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Busca_Cheques_Carnes_Testes).Assembly.Location), "..", "..", "..", "..", "src", "Tela_Financeiro_Contas_Busca_v2.xaml"))
+        Dim Codigo = Function(S As Situacao_Conta) Classe_Financeiro_Contas_Filtros_v2.Codigo(S)
+        Dim Contas = {New Financeiro_Contas With {.Ordem = 1, .Situacao = Codigo(Situacao_Conta.Depositada)},
+                      New Financeiro_Contas With {.Ordem = 2, .Situacao = Codigo(Situacao_Conta.EM_CUSTODIA)},
+                      New Financeiro_Contas With {.Ordem = 3, .Situacao = Codigo(Situacao_Conta.DESCONTADO)},
+                      New Financeiro_Contas With {.Ordem = 4, .Situacao = Codigo(Situacao_Conta.Em_Aberto)}}.AsQueryable()
+        For Each Caso In {New With {.Caixa = "Depositado", .Ordem = 1}, New With {.Caixa = "Custodiado", .Ordem = 2}, New With {.Caixa = "Descontado", .Ordem = 3}}
+            Dim Ligada = Regex.Match(Xaml, "x:Name=""Valor_Situacoes_" & Caso.Caixa & """[^>]*IsChecked=""\{Binding Pesquisa_Filtro\.(\w+)\}""")
+            Assert.True(Ligada.Success, Caso.Caixa)
+            Dim Filtro As New Classe_Financeiro_Contas_Filtros_v2
+            GetType(Classe_Financeiro_Contas_Filtros_v2).GetProperty(Ligada.Groups(1).Value).SetValue(Filtro, True, Nothing)
+            Assert.True(Filtro.Existe_Situacao_Marcada, Caso.Caixa)
+            Assert.Equal({Caso.Ordem}, Filtro.Aplicar(Contas).Select(Function(C) C.Ordem).ToArray())
+        Next
     End Sub
 
 End Class

@@ -80,4 +80,18 @@ Public Class Custodia_Desconto_Testes
         Assert.Equal(25D, Desconto.Enviar_Contas(Faturas, Situacao_Conta.EM_CUSTODIA, #5/4/2026#, "Tarifa", False).Valor_Total)
     End Sub
 
+    ''' <summary>A second discount on the screen is settled with its own titles only, less its own charges.</summary>
+    <Fact>
+    Public Sub Segundo_Desconto_Leva_So_Os_Seus_Titulos()
+        Dim Desconto As New Classe_Financeiro_Contas_Manutencao_Desconto_Cheques_Duplicatas_v2(Pagar_Receber.Receber, Tela_De_Origem.Contas_A_Receber) With {.Valor_Taxa_Reais = 10D}
+        Desconto.Preparar_Recebimento(Cheques_Escolhidos(400D, 100D))
+        Desconto.Formas_Recebimento_Pagamento.Linha.Conta_Bancaria_Valor = Desconto.Formas_Recebimento_Pagamento.Total_Geral
+
+        Desconto.Valor_Taxa_Reais = 4D
+        Desconto.Preparar_Recebimento(Cheques_Escolhidos(200D))
+        Dim Pago = Desconto.Formas_Recebimento_Pagamento
+        Assert.Equal({200D}, Pago.Lista_Informacoes_Contas.Select(Function(C) C.Valor_Conta))
+        Assert.Equal({196D, 0D}, {Pago.Total_Geral, Pago.Linha.Conta_Bancaria_Valor})
+    End Sub
+
 End Class

@@ -29,4 +29,18 @@ Public Class Devolucao_Descontados_Testes
         Assert.Equal({"Fatura 1", 4}, {CObj(Reabertas(0).Descricao), CObj(Reabertas(0).Ordem_Plano_Contas3)})
     End Sub
 
+    ''' <summary>
+    ''' A discounted title written off (its debtor paid the bank) keeps DESCONTADO with its payment date: the search of
+    ''' the return and of the write-off (Descontado ticked) leaves it out; only Descontado Baixado finds it.
+    ''' </summary>
+    <Fact>
+    Public Sub Titulo_Descontado_Baixado_Nao_Volta_A_Devolucao_Nem_A_Baixa()
+        Dim Descontado = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.DESCONTADO)
+        Dim Titulos = {New Financeiro_Contas With {.Ordem = 1, .Situacao = Descontado, .Valor_Total = 150D, .Data_Pagamento = #5/4/2026#},
+                       New Financeiro_Contas With {.Ordem = 2, .Situacao = Descontado, .Valor_Total = 90D}}.AsQueryable()
+
+        Assert.Equal({2}, (New Classe_Financeiro_Contas_Filtros_v2 With {.Situacao_Descontado = True}).Aplicar(Titulos).Select(Function(C) C.Ordem))
+        Assert.Equal({1}, (New Classe_Financeiro_Contas_Filtros_v2 With {.Situacao_Descontado_Baixado = True}).Aplicar(Titulos).Select(Function(C) C.Ordem))
+    End Sub
+
 End Class

@@ -46,4 +46,23 @@ Public Class Lancamento_Contas_Testes
         Assert.Equal(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Tipos_De_Conta_Grupo.Padrao), Grupo(Tipos_Conta.Carteira))
     End Sub
 
+    ''' <summary>
+    ''' The kind boxes of the entry's general tab write the account's kinds (Tipo, Tipo_Conta), from the kinds the
+    ''' controller lists; an account typed with any of them is found by the payment screens' search of every kind.
+    ''' </summary>
+    <Fact>
+    Public Sub Tipos_Escolhidos_No_Lancamento_Sao_Gravados_E_Encontrados_Pela_Busca()
+        Dim Xaml = IO.File.ReadAllText(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Lancamento_Contas_Testes).Assembly.Location), "..", "..", "..", "..", "src", "Filtro_Contas_Pagar_Receber.xaml"))
+        Dim Ligados = {"Combo_Tipo_Conta", "Tipo_Parc"}.Select(Function(Caixa) System.Text.RegularExpressions.Regex.Match(Xaml, "x:Name=""" & Caixa & """ ItemsSource=""\{Binding (\w+)\}""[^>]*SelectedValue=""\{Binding Linha\.(\w+)\}""")).ToList()
+        Assert.All(Ligados, Sub(L) Assert.Equal("Tipos", L.Groups(1).Value))
+        Assert.Equal({"Tipo", "Tipo_Conta"}, Ligados.Select(Function(L) L.Groups(2).Value))
+
+        Dim Controlador As New Classe_Financeiro_Contas_Lancamento_v2(Pagar_Receber.Pagar, Tela_De_Origem.Contas_A_Pagar)
+        Dim Contas = Controlador.Tipos.Select(Function(T, I) New Financeiro_Contas With {.Ordem = I + 1, .Tipo = CStr(T.Codigo)}).ToList()
+        Dim Busca As New Classe_Financeiro_Contas_Filtros_v2 With {.Tipo_Conta_Boleto = True, .Tipo_Conta_Carne = True, .Tipo_Conta_Carteira = True,
+                                                                  .Tipo_Conta_Cheque = True, .Tipo_Conta_Cartao_Credito = True, .Tipo_Conta_Cartao_Debito = True, .Tipo_Conta_Cartao_Convenio = True}
+        Assert.NotEmpty(Contas)
+        Assert.Equal(Contas.Count, Busca.Aplicar(Contas.AsQueryable()).Count())
+    End Sub
+
 End Class

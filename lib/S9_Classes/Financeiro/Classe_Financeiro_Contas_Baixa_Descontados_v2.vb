@@ -21,8 +21,9 @@ Public Class Classe_Financeiro_Contas_Baixa_Descontados_v2
     End Sub
 
     ''' <summary>
-    ''' Writes off the accounts given that are discounted: each stays DESCONTADO, paid in full on
-    ''' Data_Quitacao, with the plan of accounts chosen. The date of receipt and the plan are required. One save.
+    ''' Writes off the accounts given that are discounted and not written off yet (no payment date): each stays
+    ''' DESCONTADO, paid in full on Data_Quitacao, with the plan of accounts chosen. The date of receipt and the plan are
+    ''' required. One save.
     ''' </summary>
     Public Sub Gravar_Baixa_Descontados(Contas As IEnumerable)
         If Not Data_Quitacao.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Recebimento")
@@ -36,7 +37,7 @@ Public Class Classe_Financeiro_Contas_Baixa_Descontados_v2
         Dim Data = Data_Quitacao.Value
 
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
-            For Each Conta In Contexto.Set(Of Financeiro_Contas)().Where(Function(C) Ordens.Contains(C.Ordem) AndAlso C.Situacao = Aberto_Descontado).ToList()
+            For Each Conta In Contexto.Set(Of Financeiro_Contas)().Where(Function(C) Ordens.Contains(C.Ordem) AndAlso C.Situacao = Aberto_Descontado AndAlso Not C.Data_Pagamento.HasValue).ToList()
                 Conta.Situacao = Baixado
                 Conta.Data_Pagamento = Data
                 Conta.Valor_Pago = Conta.Valor_Total

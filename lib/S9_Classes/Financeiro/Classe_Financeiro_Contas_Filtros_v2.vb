@@ -56,6 +56,12 @@ Public Class Classe_Financeiro_Contas_Filtros_v2
     Public Property Situacao_Em_Aberto As Boolean
     Public Property Situacao_Recebido As Boolean
     Public Property Situacao_Devolvido As Boolean
+    ''' <summary>Cheques in custody at a bank (EM_CUSTODIA) / deposited (Depositada).</summary>
+    Public Property Situacao_Custodiado As Boolean
+    Public Property Situacao_Depositado As Boolean
+    ''' <summary>Titles discounted at a bank (DESCONTADO): still open / written off, their debtor having paid the bank (with their payment date).</summary>
+    Public Property Situacao_Descontado As Boolean
+    Public Property Situacao_Descontado_Baixado As Boolean
     ''' <summary>Only accounts that came from a renegotiation.</summary>
     Public Property Situacao_Somente_Renegociados As Boolean
     ''' <summary>Only protested accounts.</summary>
@@ -91,7 +97,8 @@ Public Class Classe_Financeiro_Contas_Filtros_v2
 
     Public ReadOnly Property Existe_Situacao_Marcada As Boolean
         Get
-            Return Situacao_Em_Aberto OrElse Situacao_Recebido OrElse Situacao_Devolvido
+            Return Situacao_Em_Aberto OrElse Situacao_Recebido OrElse Situacao_Devolvido OrElse Situacao_Custodiado OrElse Situacao_Depositado OrElse
+                   Situacao_Descontado OrElse Situacao_Descontado_Baixado
         End Get
     End Property
 
@@ -189,6 +196,9 @@ Public Class Classe_Financeiro_Contas_Filtros_v2
         If Situacao_Em_Aberto OrElse Somente_Cheques_Em_Aberto Then Situacoes.Add(Codigo(Situacao_Conta.Em_Aberto))
         If Situacao_Recebido Then Situacoes.Add(Codigo(Situacao_Conta.Efetivada))
         If Situacao_Devolvido Then Situacoes.Add(Codigo(Situacao_Conta.Devolvido))
+        If Situacao_Custodiado Then Situacoes.Add(Codigo(Situacao_Conta.EM_CUSTODIA))
+        If Situacao_Depositado Then Situacoes.Add(Codigo(Situacao_Conta.Depositada))
+        If Situacao_Descontado OrElse Situacao_Descontado_Baixado Then Situacoes.Add(Codigo(Situacao_Conta.DESCONTADO))
         Return Situacoes
     End Function
 
@@ -258,6 +268,10 @@ Public Class Classe_Financeiro_Contas_Filtros_v2
         If Tipos.Count > 0 Then Consulta = Consulta.Where(Function(C) Tipos.Contains(C.Tipo))
         Dim Situacoes = Situacoes_Marcadas()
         If Situacoes.Count > 0 Then Consulta = Consulta.Where(Function(C) Situacoes.Contains(C.Situacao))
+        ' A discounted title is written off when its debtor paid the bank: it keeps DESCONTADO, with its payment date.
+        Dim Descontado = Codigo(Situacao_Conta.DESCONTADO)
+        If Situacao_Descontado AndAlso Not Situacao_Descontado_Baixado Then Consulta = Consulta.Where(Function(C) C.Situacao <> Descontado OrElse Not C.Data_Pagamento.HasValue)
+        If Situacao_Descontado_Baixado AndAlso Not Situacao_Descontado Then Consulta = Consulta.Where(Function(C) C.Situacao <> Descontado OrElse C.Data_Pagamento.HasValue)
         If Situacao_Somente_Renegociados Then Consulta = Consulta.Where(Function(C) If(C.Ordem_Renegociado_Agrupado, 0) <> 0)
         If Protestado Then Consulta = Consulta.Where(Function(C) C.Protestado)
         If Exclui_Cartao_Baixa_Automatica Then Consulta = Consulta.Where(Function(C) Not C.Baixa_Automatica)

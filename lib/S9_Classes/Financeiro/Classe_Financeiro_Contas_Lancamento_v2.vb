@@ -25,6 +25,10 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
     Public ReadOnly Property Detalhe_Cartao As New Detalhes_Sub_Tabela(Of Administradoras_Cartao, Financeiro_Contas)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
     Public ReadOnly Property Detalhe_Banco As New Detalhes_Sub_Tabela(Of Bancos, Financeiro_Contas)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
 
+    ''' <summary>The kinds an account is typed as (its Tipo and Tipo_Conta), as the collection groups list them, less those the accounts search has no box for.</summary>
+    Public ReadOnly Property Tipos As JaltaRio_Funcoes.Lista_Combo = JaltaRio_Funcoes.Ex_Enumeradores.Listar(Of Tipos_Conta)(Nothing,
+        Function(E) {Tipos_Conta.Carteira, Tipos_Conta.Boleto, Tipos_Conta.Carne, Tipos_Conta.Cheque}.Contains(CType(E.Valor, Tipos_Conta)))
+
     Public Sub New(Tipo_RecPag As Pagar_Receber, Tela_Origem As Tela_De_Origem)
         MyBase.New(Tipo_RecPag, Tela_Origem)
         Configuracoes = New Classe_Financeiro_Contas_Configuracoes_v2(Tipo_RecPag, Tela_Origem)

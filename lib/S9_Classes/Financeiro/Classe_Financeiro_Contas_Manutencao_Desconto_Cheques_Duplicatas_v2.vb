@@ -34,6 +34,16 @@ Public Class Classe_Financeiro_Contas_Manutencao_Desconto_Cheques_Duplicatas_v2
         Return Enviar_Ao_Banco(clientes_Select, Situacao_Conta.DESCONTADO, "Tarifa de desconto de títulos", Formas_Recebimento_Pagamento)
     End Function
 
+    ''' <summary>
+    ''' A new settlement (Formas_Recebimento_Pagamento) for the discount of the titles given: what the bank pays for them,
+    ''' its charges (Valor_Taxa_Reais) taken off as its discount. Nothing of an earlier settlement carries into it.
+    ''' </summary>
+    Public Sub Preparar_Recebimento(Titulos As IEnumerable)
+        Formas_Recebimento_Pagamento = Nothing
+        Formas_Recebimento_Pagamento.Insere_Conta_Forma_Pagamento(Titulos)
+        Formas_Recebimento_Pagamento.Desconto = Valor_Taxa_Reais
+    End Sub
+
     ''' <summary>Clears the discount being typed (bank, account, charges, simulation).</summary>
     Public Sub Limpar_Propriedades()
         Detalhe_Cli_For.Inicializar()

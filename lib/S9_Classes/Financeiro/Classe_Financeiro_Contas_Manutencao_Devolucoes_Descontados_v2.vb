@@ -24,10 +24,17 @@ Public Class Classe_Financeiro_Contas_Manutencao_Devolucoes_Descontados_v2
     ''' <summary>
     ''' The payment to the bank of the titles returned is written as the maintenance writes a settlement (the forms
     ''' chosen, the bank account debited when paid from it); then the titles are returned (Devolver_Titulos), with the
-    ''' interest and charges of the return shared among them. True when the payment was written.
+    ''' interest and charges of the return shared among them. True when the payment was written. A title already written
+    ''' off (its debtor paid the bank: DESCONTADO with its payment date) is not returned: nothing is written.
     ''' </summary>
     Public Overrides Async Function Receber(clientes_Select As IEnumerable, Optional Abrir_Modal_Senha As Boolean = False) As Task(Of Boolean)
         Dim Ordens = clientes_Select.Cast(Of IFinanceiro_Contas)().Select(Function(C) C.Ordem).ToList()
+        Dim Descontado = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.DESCONTADO)
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            If Contexto.Set(Of Financeiro_Contas)().Any(Function(C) Ordens.Contains(C.Ordem) AndAlso C.Situacao = Descontado AndAlso C.Data_Pagamento.HasValue) Then
+                Throw New Campo_Incorreto("Situação", "Títulos descontados já baixados não podem ser devolvidos.")
+            End If
+        End Using
         Dim Juros = Valor_Juros_Reais, Taxas = Valor_Taxa_Reais, Descricao = Descricao_Historico
         Dim Data = If(Formas_Recebimento_Pagamento.Data_Recebimento_Pagamento, Date.Today)
         If Not Await MyBase.Receber(clientes_Select, Abrir_Modal_Senha) Then Return False
