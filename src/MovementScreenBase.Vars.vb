@@ -70,7 +70,8 @@ Partial Public MustInherit Class MovementScreenBase
 
             ' Pressing OK in the date dialog resumes the save through the controller. When the
             ' setting is off, no dialog is shown and this handler does not call
-            ' Continuar_Gravacao.
+            ' Continuar_Gravacao. OK closes the dialog first, as the batch sending's does.
+            AddHandler UC_Data_Saida_tela.Pressionou_OK, Sub() UC_Data_Saida_tela.Close()
             AddHandler UC_Data_Saida_tela.Pressionou_OK, AddressOf Controlador_Movimento.Continuar_Gravacao
 
             UC_Data_Saida_tela.ShowDialog()

@@ -9,7 +9,7 @@ Imports S9_Classe_Dados
 ''' Runs the program's own data access with no server: while it is in use, a connection to the server "sem_servidor"
 ''' (Conexao) is taken as open and its database as existing; every query Entity Framework sends on it is kept in
 ''' Comandos, as SQL Server would get it (its values in Valores: an insert's by column, with the new key as Ordem), and
-''' answered with no rows; a save's row inserted gets a new key, the others are taken as written.
+''' answered with no rows (or those Linhas gives); a save's row inserted gets a new key, the others are taken as written.
 ''' </summary>
 Public Class Sem_Servidor
     Implements IDbConnectionInterceptor, IDbCommandInterceptor, IDbTransactionInterceptor, IDisposable
@@ -32,6 +32,8 @@ Public Class Sem_Servidor
         End Function)
 
     Public ReadOnly Property Comandos As New List(Of String)
+    ''' <summary>The rows a query is answered with, given its SQL (Nothing: none): each object's properties fill the columns it reads.</summary>
+    Public Property Linhas As Func(Of String, IEnumerable(Of Object))
     Public ReadOnly Property Valores As New List(Of Dictionary(Of String, Object))
     Private _Ultima_Chave As Integer
 
@@ -71,7 +73,14 @@ Public Class Sem_Servidor
     ''' <summary>No rows; an aggregate (Sum, Any ...) reads its one row: nothing summed (NULL), nothing found (False); an insert its new key.</summary>
     Private Function Resposta(Sql As String) As DbDataReader
         Dim Tabela As New DataTable
-        If Sql.StartsWith("INSERT") Then
+        Dim Dadas = If(Linhas Is Nothing, Nothing, Linhas(Sql))
+        If Dadas IsNot Nothing Then
+            Dim Colunas = Regex.Matches(Sql.Substring(0, Sql.IndexOf("FROM")), "AS \[(\w+)\]").Cast(Of Match)().Select(Function(C) C.Groups(1).Value).ToList()
+            Colunas.ForEach(Sub(C) Tabela.Columns.Add(C, GetType(Object)))
+            For Each Linha In Dadas
+                Tabela.Rows.Add(Colunas.Select(Function(C) If(Linha.GetType().GetProperty(C).GetValue(Linha), DBNull.Value)).ToArray())
+            Next
+        ElseIf Sql.StartsWith("INSERT") Then
             Tabela.Columns.Add("Ordem", GetType(Integer))
             _Ultima_Chave += 1
             Tabela.Rows.Add(_Ultima_Chave)

@@ -38,6 +38,16 @@ Public Class NFe_Destinadas_Testes
         Assert.DoesNotContain(CInt(Classe_NFe_Destinadas_Notas.Sem_Manifestacao), Situacoes)
     End Sub
 
+    ''' <summary>
+    ''' The older screen's manifestations tab offers the situations of Situacao_Manifestacao_Consulta, the first chosen,
+    ''' and lists the notes kept with the code chosen: the received notes' (none yet) comes first.
+    ''' </summary>
+    <Fact>
+    Public Sub Aba_De_Manifestacoes_Oferece_Primeiro_As_Notas_Recebidas()
+        Dim Primeira = [Enum].GetValues(GetType(Situacao_Manifestacao_Consulta)).Cast(Of [Enum])().First()
+        Assert.Equal(Classe_NFe_Destinadas_Notas.Sem_Manifestacao, CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Primeira)))
+    End Sub
+
     ''' <summary>The NF-e export's "Recebidas" writes the downloaded received notes within its filters, as they came.</summary>
     <Fact>
     Public Sub Exportacao_Das_Recebidas_Grava_As_Notas_Baixadas_Do_Filtro()

@@ -197,6 +197,25 @@ Public Class NFe_Testes
         Assert.Contains("FROM [dbo].[View_Movimento_Resumo_NFe]", Lidas(1))
     End Sub
 
+    ''' <summary>
+    ''' A note re-sent on the batch screen and authorised: the search after the sending lists it as the sending wrote it
+    ''' (protocol, key, XML), which its XML export, e-mail and cancellation ask, not as the screen's first search read it.
+    ''' </summary>
+    <Fact>
+    Public Sub Envio_Em_Lote_Lista_A_Nota_Como_O_Envio_A_Gravou()
+        Dim Gravada As Object() = {New View_Movimento_Resumo_NFe With {.Ordem = 5, .Ordem_Movimento = 7, .Modelo = "55", .Tipo_Movimento = "S", .Situacao = "E"}}
+        Dim Notas As Classe_Movimento_NFe = Nothing
+        Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                 Notas = New Classe_Movimento_NFe(S9_Ambiente.Enumerador.Movimento.Tipo_Movimento.Saida)
+                                                 Notas.Executa_Pesquisa_NFe()
+                                                 Gravada = {New View_Movimento_Resumo_NFe With {.Ordem = 5, .Ordem_Movimento = 7, .Modelo = "55", .Tipo_Movimento = "S", .Situacao = "A",
+                                                                                                 .Protocolo_Autorizacao = "135240000000001", .Chave_Acesso = New String("3"c, 44), .XML_NFe = "<NFe/>"}}
+                                                 Notas.Executa_Pesquisa_NFe()
+                                             End Sub, Function(Sql) If(Sql.Contains("AS [XML_NFe]"), Gravada, Nothing))
+        Dim Nota = Assert.Single(Notas.Lista.Cast(Of View_Movimento_Resumo_NFe)())
+        Assert.Equal({"A", "135240000000001", New String("3"c, 44), "<NFe/>"}, {Nota.Situacao, Nota.Protocolo_Autorizacao, Nota.Chave_Acesso, Nota.XML_NFe})
+    End Sub
+
     <Fact>
     Public Sub Nota_Complementar_Refere_A_Nota_De_Origem()
         Dim Nota As New View_Movimento_Resumo_NFe With {.Modelo = "55", .Serie = "1", .Numero = 14, .Tipo_Movimento = "S", .Data_Emissao = New Date(2024, 5, 2)}

@@ -261,6 +261,22 @@ Public Class Movimento_Saida_Testes
     End Sub
 
     ''' <summary>
+    ''' A sale written from the sale screen is written with its version (Versao_Gravacao, the first), which the correction
+    ''' letter reads before sending (a sequence converted from the older program starts with "8.").
+    ''' </summary>
+    <Fact>
+    Public Sub Venda_Gravada_Leva_A_Sua_Versao()
+        Dim Venda As Classe_Movimento_Saida_Tela_Saida = Nothing
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                                Venda = New Classe_Movimento_Saida_Tela_Saida
+                                                                Venda.Nova_Linha()
+                                                                Venda.Gravar()
+                                                            End Sub)
+        Assert.Equal("1", Servidor.Valores(Servidor.Comandos.FindIndex(Function(C) C.StartsWith("INSERT [dbo].[Movimento](")))("Versao_Gravacao"))
+        Assert.False(Venda.Linha.Versao_Gravacao.StartsWith("8."))
+    End Sub
+
+    ''' <summary>
     ''' Deleting a written sale removes, with the sale, its two items and its search row (which the movement search lists),
     ''' in one save.
     ''' </summary>

@@ -941,7 +941,8 @@ Public Class Movimento
         End Set
     End Property
 
-    Private _Versao_Gravacao As String
+    ' A movement is written from its first version on (Classe_Movimento_Log numbers the next ones).
+    Private _Versao_Gravacao As String = "1"
     Public Property Versao_Gravacao As String
         Get
             Return _Versao_Gravacao

@@ -250,7 +250,8 @@ Public Class Classe_Movimento_NFe
     ''' </summary>
     Public Sub Executa_Pesquisa_NFe()
         Inicia_Lista_Nao_Editavel(Movimentos_Sem_Nota(), Sem_Notificacao:=True)
-        Executa_Pesquisa(Monta_Query_Pro(Contexto_Lista), 1, True, Acrescentar:=True)
+        ' The notes are read as stored (not the rows the list's context holds), as the sending wrote them.
+        Executa_Pesquisa(Monta_Query_Pro(Contexto_Lista), 1, True, Sem_Rastreamento:=True, Acrescentar:=True)
     End Sub
 
     ''' <summary>
@@ -374,7 +375,8 @@ Public Class Classe_Movimento_NFe
                                     If Gerada.Ordem <> 0 Then Gravar_Situacao(Gerada, "E", ex.Message)
                                     RaiseEvent Erro(ex)
                                 End Try
-                                Nota.Situacao = Gerada.Situacao
+                                ' The grid's row shows what the sending wrote (situation, protocol, key, XML).
+                                If Gerada IsNot Nota Then JaltaRio_Funcoes.Objetos.Transfere_Dados(Gerada, Nota)
                             Next
                         End Sub)
         For Each Erro_Nota In Erros

@@ -743,6 +743,8 @@ Public MustInherit Class Classe_Movimento
                 ' The movement's key is needed by its items: write it first.
                 MyBase.Gravar_Linha()
             End If
+            ' Every movement written carries its version (Versao_Gravacao), which the correction letter reads.
+            If String.IsNullOrEmpty(Linha.Versao_Gravacao) Then Controlador_Log.Criar_Nova_Versao(1)
             Controlador_Itens.Preparar_Gravacao(Contexto_Linha, Linha.Ordem)
             ' The search row is written with the movement and its items.
             Preencher_Pesquisa()

@@ -6,6 +6,7 @@ Namespace Enumerador.Movimento.NFe
     ''' awareness of the operation, after which the note may be downloaded).
     ''' </summary>
     Public Enum Situacao_Manifestacao_Consulta
+        <Enumerador(0, "Sem Manifestação")> Sem_Manifestacao = 0
         Confirmação_da_Operação = 1
         Operação_não_Realizada = 3
         Nao_Conhecida_ou_Nao_Realizada = 4
