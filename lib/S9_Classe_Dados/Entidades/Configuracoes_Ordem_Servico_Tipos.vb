@@ -16,6 +16,16 @@ Public Class Configuracoes_Ordem_Servico_Tipos
         End Set
     End Property
 
+    Private _Nome_Tipo As String
+    Public Property Nome_Tipo As String
+        Get
+            Return _Nome_Tipo
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Tipo, value)
+        End Set
+    End Property
+
     Private _Focus As String
     Public Property Focus As String
         Get

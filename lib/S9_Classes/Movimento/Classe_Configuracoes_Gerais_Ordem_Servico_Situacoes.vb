@@ -31,6 +31,12 @@ Public Class Classe_Configuracoes_Gerais_Ordem_Servico_Situacoes
         Envia_Propriedade_Alterada("Titulo")
     End Sub
 
+    ''' <summary>Writes the situation; one without a name is refused (Campo_Obrigatorio_Branco "Nome").</summary>
+    Public Overrides Sub Gravar_Linha()
+        If Linha IsNot Nothing AndAlso String.IsNullOrWhiteSpace(Linha.Nome_Situacao) Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Nome")
+        MyBase.Gravar_Linha()
+    End Sub
+
     ''' <summary>Deletes the rows from the database and from the list.</summary>
     Public Sub Remover_Lista(Itens As IEnumerable(Of Configuracoes_Ordem_Servico_Situacoes))
         Dim Remover = Itens.ToList
