@@ -1,6 +1,7 @@
 Imports System.Data.Entity
 Imports S9_Ambiente
 Imports S9_Classe_Dados
+Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
@@ -131,7 +132,35 @@ Public Class Classe_Cli_For
         Controlador_Fotos.Gravar(Linha.Ordem)
     End Sub
 
-    ''' <summary>Writes the row, and its photo when it was read or changed.</summary>
+    ''' <summary>
+    ''' Raises Campo_Obrigatorio_Branco, under the name the register marks, for the first field the row lacks: the code,
+    ''' name, type and person kind, and those the settings require on saving (OBRIGATORIO_*): a person's CPF and RG, a
+    ''' company's CNPJ, the CEP, address, number, complement, district, city and state, the main phone, the class and the
+    ''' delivery address.
+    ''' </summary>
+    Public Sub Validar()
+        Dim C = Configuracao
+        Dim Fisica = Linha.Fisica_Juridica = "F", Juridica = Linha.Fisica_Juridica = "J"
+        If String.IsNullOrWhiteSpace(Linha.Codigo) Then Throw New Campo_Obrigatorio_Branco("Código")
+        If String.IsNullOrWhiteSpace(Linha.Nome) Then Throw New Campo_Obrigatorio_Branco("Nome")
+        If String.IsNullOrWhiteSpace(Linha.Tipo) Then Throw New Campo_Obrigatorio_Branco("Tipo")
+        If String.IsNullOrWhiteSpace(Linha.Fisica_Juridica) Then Throw New Campo_Obrigatorio_Branco("Física/Jurídica")
+        If C.OBRIGATORIO_CPF AndAlso Fisica AndAlso String.IsNullOrWhiteSpace(Linha.CPF) Then Throw New Campo_Obrigatorio_Branco("CPF")
+        If C.OBRIGATORIO_RG AndAlso Fisica AndAlso String.IsNullOrWhiteSpace(Linha.RG) Then Throw New Campo_Obrigatorio_Branco("RG")
+        If C.OBRIGATORIO_CNPJ AndAlso Juridica AndAlso String.IsNullOrWhiteSpace(Linha.CNPJ) Then Throw New Campo_Obrigatorio_Branco("CNPJ")
+        If C.OBRIGATORIO_CEP AndAlso String.IsNullOrWhiteSpace(Linha.CEP) Then Throw New Campo_Obrigatorio_Branco("CEP")
+        If C.OBRIGATORIO_ENDERECO AndAlso String.IsNullOrWhiteSpace(Linha.Endereco) Then Throw New Campo_Obrigatorio_Branco("Endereço")
+        If C.OBRIGATORIO_NUMERO AndAlso String.IsNullOrWhiteSpace(Linha.Numero) Then Throw New Campo_Obrigatorio_Branco("Número")
+        If C.OBRIGATORIO_COMPLEMENTO AndAlso String.IsNullOrWhiteSpace(Linha.Complemento) Then Throw New Campo_Obrigatorio_Branco("Complemento")
+        If C.OBRIGATORIO_BAIRRO AndAlso String.IsNullOrWhiteSpace(Linha.Bairro) Then Throw New Campo_Obrigatorio_Branco("Bairro")
+        If C.OBRIGATORIO_CIDADE_ESTADO AndAlso String.IsNullOrWhiteSpace(Linha.Cidade) Then Throw New Campo_Obrigatorio_Branco("Cidade")
+        If C.OBRIGATORIO_CIDADE_ESTADO AndAlso String.IsNullOrWhiteSpace(Linha.Estado) Then Throw New Campo_Obrigatorio_Branco("Estado")
+        If C.OBRIGATORIO_TELEFONES AndAlso String.IsNullOrWhiteSpace(Linha.Fone_1) Then Throw New Campo_Obrigatorio_Branco("Telefones")
+        If C.OBRIGATORIO_CLASSE_CLIENTE AndAlso Linha.Ordem_Classe = 0 Then Throw New Campo_Obrigatorio_Branco("Classe")
+        If C.OBRIGATORIO_ENDERECO_ENTREGA AndAlso String.IsNullOrWhiteSpace(Linha.Endereco_Entr) Then Throw New Campo_Obrigatorio_Branco("Endereço Entrega")
+    End Sub
+
+    ''' <summary>Checks the row (Validar) and writes it, and its photo when it was read or changed.</summary>
     Public Overrides Sub Gravar_Linha()
         If Linha IsNot Nothing Then
             Linha.Ordem_Classe = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Classe_Cli_For)
@@ -144,6 +173,7 @@ Public Class Classe_Cli_For
             Linha.Ordem_Tecnico = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Tecnico1)
             Linha.Ordem_Tecnico2 = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Tecnico2)
             Linha.Ordem_Filial = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Filial)
+            Validar()
         End If
         MyBase.Gravar_Linha()
         If _Controlador_Fotos IsNot Nothing AndAlso _Controlador_Fotos.Linha IsNot Nothing AndAlso (_Controlador_Fotos.Linha.Ordem <> 0 OrElse Not String.IsNullOrEmpty(_Controlador_Fotos.Linha.Foto)) Then

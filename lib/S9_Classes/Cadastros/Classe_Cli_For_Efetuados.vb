@@ -53,7 +53,10 @@ Public Class Classe_Cli_For_Efetuados
         Detalhe_Funcionario.Valor_Salvar = Ambiente.Usuario_Atual.Instancia.Ordem
     End Sub
 
-    ''' <summary>Writes the contact as one of the register, made by the employee chosen.</summary>
+    ''' <summary>
+    ''' Writes the contact as one of the register, made by the employee chosen; its kind, employee, person spoken to and
+    ''' description are required (Campo_Obrigatorio_Branco).
+    ''' </summary>
     Public Overloads Sub Gravar_Linha(Ordem_Cli_For As Integer)
         If Ordem_Cli_For = 0 Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Cliente/Fornecedor", "Grave o cadastro antes de registrar um contato.")
         Linha.Ordem_Cli_For = Ordem_Cli_For
@@ -62,6 +65,10 @@ Public Class Classe_Cli_For_Efetuados
         Linha.Codigo_Tipo_Contato = Convert.ToString(Detalhe_Tipo_Contato.Valor_Chave)
         Linha.Codigo_Funcionario = Convert.ToString(Detalhe_Funcionario.Valor_Chave)
         Linha.Nome_Funcionario = Convert.ToString(Detalhe_Funcionario.Valor_Detalhe)
+        If Linha.Ordem_Tipo_Contato = 0 Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Tipo")
+        If Linha.Ordem_Funcionario = 0 Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Funcionário")
+        If String.IsNullOrWhiteSpace(Linha.Falou_Com) Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Falou Com")
+        If String.IsNullOrWhiteSpace(Linha.Descricao) Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Descrição")
         If Not Linha.Data.HasValue Then Linha.Data = Now
         MyBase.Gravar_Linha()
     End Sub

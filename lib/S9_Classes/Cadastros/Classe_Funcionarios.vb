@@ -1,6 +1,7 @@
 Imports System.Data.Entity
 Imports S9_Ambiente
 Imports S9_Classe_Dados
+Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
@@ -261,10 +262,22 @@ Public Class Classe_Funcionarios
     End Property
 
     ''' <summary>
-    ''' Writes the employee, the lists of branches and operations that were read, and the photos changed; with
-    ''' Usar_Permissoes also his security entries, permissions, service order situations and default registers.
+    ''' Raises Campo_Obrigatorio_Branco for the first field the employee lacks: code, name, nickname and the password the
+    ''' login asks.
+    ''' </summary>
+    Public Sub Validar()
+        If String.IsNullOrWhiteSpace(Linha.Codigo) Then Throw New Campo_Obrigatorio_Branco("Código")
+        If String.IsNullOrWhiteSpace(Linha.Nome) Then Throw New Campo_Obrigatorio_Branco("Nome")
+        If String.IsNullOrWhiteSpace(Linha.Apelido) Then Throw New Campo_Obrigatorio_Branco("Apelido")
+        If String.IsNullOrEmpty(Linha.Senha) Then Throw New Campo_Obrigatorio_Branco("Senha")
+    End Sub
+
+    ''' <summary>
+    ''' Checks the employee (Validar) and writes him, the lists of branches and operations that were read, and the photos
+    ''' changed; with Usar_Permissoes also his security entries, permissions, service order situations and default registers.
     ''' </summary>
     Public Overrides Sub Gravar_Linha()
+        Validar()
         If _Detalhe_Cli_For IsNot Nothing AndAlso IsNumeric(_Detalhe_Cli_For.Valor_Salvar) Then
             Linha.Ordem_Cli_For = CInt(_Detalhe_Cli_For.Valor_Salvar)
             _Detalhe_Cli_For.Inicializar()

@@ -274,8 +274,8 @@ Public Class Classe_Operacoes
     End Sub
 
     ''' <summary>
-    ''' Checks the row and writes it with its branches. Throws Campo_Obrigatorio_Branco for a missing code
-    ''' or name, Campo_Incorreto for a repeated code and for a quote or order that moves money or
+    ''' Checks the row and writes it with its branches. Throws Campo_Obrigatorio_Branco for a missing code,
+    ''' name, name for the note or type, Campo_Incorreto for a repeated code and for a quote or order that moves money or
     ''' stock (Ocorreu_Erro_* tell which).
     ''' </summary>
     Public Overrides Sub Gravar_Linha()
@@ -291,6 +291,8 @@ Public Class Classe_Operacoes
     Private Sub Validar_Linha()
         If String.IsNullOrWhiteSpace(Linha.Codigo) Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Código")
         If String.IsNullOrWhiteSpace(Linha.Nome) Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Nome")
+        If String.IsNullOrWhiteSpace(Linha.Nome_Nota) Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Nome para Nota")
+        If String.IsNullOrWhiteSpace(Linha.Tipo) Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Tipo da Operação")
         Dim Repetido = Busca_Codigo_Repitido(Linha.Codigo)
         If Repetido <> "" Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Incorreto("Código", "O código já está em uso pela operação " & Repetido & ".")
 

@@ -1,6 +1,7 @@
 Imports System.Data.Entity
 Imports S9_Ambiente
 Imports S9_Classe_Dados
+Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
@@ -610,9 +611,26 @@ Public Class Classe_ProdServ
         Return True
     End Function
 
+    ''' <summary>
+    ''' Raises Campo_Obrigatorio_Branco, under the name the register marks, for the first field the item lacks: the code and
+    ''' the name, and in the Corporate edition (where the register offers the taxes of a new item) those the settings
+    ''' require (OBRIGA_*): the tax classes of exit and entry, a product's NCM and a service's NBS.
+    ''' </summary>
+    Public Sub Validar()
+        If String.IsNullOrWhiteSpace(Linha.Codigo) Then Throw New Campo_Obrigatorio_Branco("Codigo")
+        If String.IsNullOrWhiteSpace(Linha.Nome) Then Throw New Campo_Obrigatorio_Branco("Nome")
+        If Not Ambiente.Seguranca.Habilita_Corporate Then Exit Sub
+        Dim C = Configuracao, Servico = Linha.Tipo = "V"
+        If C.OBRIGA_CLASSE_IMPOSTO_SAIDA AndAlso Linha.Ordem_Classe_Imposto_Saida = 0 Then Throw New Campo_Obrigatorio_Branco("Classe de Impostos de Saída")
+        If C.OBRIGA_CLASSE_IMPOSTO_ENTRADA AndAlso Linha.Ordem_Classe_Imposto_Entrada = 0 Then Throw New Campo_Obrigatorio_Branco("Classe de Impostos de Entrada")
+        If C.OBRIGA_NCM AndAlso Not Servico AndAlso Linha.Ordem_NCM = 0 Then Throw New Campo_Obrigatorio_Branco("NCM")
+        If C.OBRIGA_NBS AndAlso Servico AndAlso Linha.Ordem_NBS = 0 Then Throw New Campo_Obrigatorio_Branco("NBS")
+    End Sub
+
     ''' <summary>Writes the product (a new one with the day and the employee who registered it) with its code fields, its pictures, its similar products and the fractionings taken out of its tab.</summary>
     Public Overrides Sub Gravar_Linha()
         If Linha IsNot Nothing Then Detalhes_Para_Linha()
+        If Linha IsNot Nothing Then Validar()
         If Linha IsNot Nothing AndAlso Linha.Ordem = 0 Then
             Linha.Data_Cadastro = Date.Now
             If Ambiente.Usuario_Atual.Instancia IsNot Nothing Then Linha.Ordem_Funcionario_Cadastro = Ambiente.Usuario_Atual.Instancia.Ordem

@@ -62,8 +62,11 @@ Public Class Classe_Tabelas_Preco
         Return Achou
     End Function
 
-    ''' <summary>Writes the table and then its payment plan.</summary>
+    ''' <summary>
+    ''' Writes the table and then its payment plan; a table without a name is refused (Campo_Obrigatorio_Branco "Nome").
+    ''' </summary>
     Public Overrides Sub Gravar_Linha()
+        If Linha IsNot Nothing AndAlso String.IsNullOrWhiteSpace(Linha.Nome) Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Nome")
         MyBase.Gravar_Linha()
         Controlador_Configura_Tabela_Divisao.Gravar_Lista(Linha.Ordem)
         _Quantidade_Parcelas = Controlador_Configura_Tabela_Divisao.Lista.Count

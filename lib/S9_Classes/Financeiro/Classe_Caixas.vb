@@ -96,6 +96,16 @@ Public Class Classe_Caixas
         Return If(Detalhe.Valor_Salvar Is Nothing OrElse Not IsNumeric(Detalhe.Valor_Salvar), 0, CInt(Detalhe.Valor_Salvar))
     End Function
 
+    ''' <summary>
+    ''' The code and the name are required, and when withdrawals are told (to the operator or the supervisor) the alert
+    ''' value, and the supervisor when he is told.
+    ''' </summary>
+    Protected Overrides Sub Validar_Obrigatorios()
+        MyBase.Validar_Obrigatorios()
+        If Linha.Sangria_Envia_Supervisor AndAlso Linha.Ordem_Funcionario_Supervisor = 0 Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Supervisor")
+        If (Linha.Sangria_Envia_Operador OrElse Linha.Sangria_Envia_Supervisor) AndAlso Linha.Sangria_Valor_Alerta = 0 Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Valor de Alerta")
+    End Sub
+
     ''' <summary>Writes the register with its supervisor, its closing and withdrawal registers and its employees.</summary>
     Public Overrides Sub Gravar_Linha()
         If Linha Is Nothing Then

@@ -94,6 +94,21 @@ Public MustInherit Class Classe_Financeiro_Cadastro_Base(Of T As {Class, New})
         End Using
     End Function
 
+    ''' <summary>
+    ''' Raises Campo_Obrigatorio_Branco for the first field of the row its register requires that is blank: the code, the
+    ''' name, and those a register adds.
+    ''' </summary>
+    Protected Overridable Sub Validar_Obrigatorios()
+        If String.IsNullOrWhiteSpace(CStr(Valor_Campo(Linha, "Codigo"))) Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Código")
+        If String.IsNullOrWhiteSpace(CStr(Valor_Campo(Linha, "Nome"))) Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Nome")
+    End Sub
+
+    ''' <summary>Checks the row (Validar_Obrigatorios) and writes it.</summary>
+    Public Overrides Sub Gravar_Linha()
+        If Linha IsNot Nothing Then Validar_Obrigatorios()
+        MyBase.Gravar_Linha()
+    End Sub
+
     ''' <summary>True when a row other than the current one has the code Codigo.</summary>
     Public Function Busca_Codigo_Repitido(Codigo As Object) As Boolean
         If Codigo Is Nothing OrElse CStr(Codigo).Trim() = "" Then Return False

@@ -27,6 +27,12 @@ Public Class Classe_Plano_Contas2
         MyBase.Gravar_Linha()
     End Sub
 
+    ''' <summary>The code, the name and the level 1 account are required.</summary>
+    Protected Overrides Sub Validar_Obrigatorios()
+        MyBase.Validar_Obrigatorios()
+        If Linha.Ordem_Plano_Contas1 = 0 Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Plano de Contas Nível 1")
+    End Sub
+
     ''' <summary>Searches as every register does; each account listed shows the code and name of its level 1 account.</summary>
     Public Overrides Sub Executa_Pesquisa(Optional Consulta As IQueryable = Nothing, Optional Pagina As Integer = 0, Optional Atualizar As Boolean = False,
                                           Optional Sem_Rastreamento As Boolean = False, Optional Acrescentar As Boolean = False,

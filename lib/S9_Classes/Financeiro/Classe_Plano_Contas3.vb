@@ -55,4 +55,10 @@ Public Class Classe_Plano_Contas3
         MyBase.Gravar_Linha()
     End Sub
 
+    ''' <summary>The code, the name and the level 2 account are required.</summary>
+    Protected Overrides Sub Validar_Obrigatorios()
+        MyBase.Validar_Obrigatorios()
+        If Linha.Ordem_Plano_Contas2 = 0 Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Plano de Contas Nível 2")
+    End Sub
+
 End Class

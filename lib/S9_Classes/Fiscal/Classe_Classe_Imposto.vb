@@ -111,6 +111,13 @@ Public Class Classe_Classe_Imposto
         Return Achou
     End Function
 
+    ''' <summary>Writes the class; a class without a code or a name is refused (Campo_Obrigatorio_Branco "Código", "Nome").</summary>
+    Public Overrides Sub Gravar_Linha()
+        If Linha IsNot Nothing AndAlso String.IsNullOrWhiteSpace(Linha.Codigo) Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Código")
+        If Linha IsNot Nothing AndAlso String.IsNullOrWhiteSpace(Linha.Nome) Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Nome")
+        MyBase.Gravar_Linha()
+    End Sub
+
     ''' <summary>The name of another class of this direction that has the code, or "" when none has it.</summary>
     Public Function Busca_Codigo_Repetido(Codigo As Integer) As String
         Dim Texto As String = Codigo.ToString()

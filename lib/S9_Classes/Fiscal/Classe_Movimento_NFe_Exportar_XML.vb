@@ -102,10 +102,17 @@ Public Class Classe_Movimento_NFe_Exportar_XML
 
     ''' <summary>
     ''' Searches the notes of the filters and writes their XML into the folder; raises Terminou_Exportacao. The notes
-    ''' received (Tipo_Emissao_Nota 1) are those the received NF-e screen downloaded (NFe_Destinadas_Notas).
+    ''' received (Tipo_Emissao_Nota 1) are those the received NF-e screen downloaded (NFe_Destinadas_Notas). The branch,
+    ''' the kind, the period and the folder are required (Campo_Obrigatorio_Branco, named as the screen marks them).
     ''' </summary>
     Public Overloads Sub Executa_Pesquisa()
-        If String.IsNullOrWhiteSpace(Controlador_Filtro.Caminho) OrElse Not Directory.Exists(Controlador_Filtro.Caminho) Then
+        Dim F = Controlador_Filtro
+        If CInt(Val(If(F.Detalhe_Filial.Valor_Salvar, 0))) = 0 Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Filial")
+        If String.IsNullOrWhiteSpace(F.Tipo_Movimento) Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Tipo")
+        If Not F.Data_Emissao_Inicial.HasValue Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Data Inicial")
+        If Not F.Data_Emissao_Final.HasValue Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Data Final")
+        If String.IsNullOrWhiteSpace(F.Caminho) Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Caminho")
+        If Not Directory.Exists(F.Caminho) Then
             Throw New S9_Excecao.Excecoes.Validacao.Campo_Incorreto("Caminho", "Informe uma pasta existente para gravar os arquivos.")
         End If
         Dim Quantidade As Integer
