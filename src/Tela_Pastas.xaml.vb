@@ -31,6 +31,7 @@ Partial Public Class Tela_Pastas
         'Associa o Controlador de dados com a tela
         _Tela_Pai = Tela_Pai
         _Controlador_Pastas = Controlador_Pastas
+        _Controlador_Pastas.Campo_Nome = "Nome"
         ' A blank folder record is loaded before the checker starts, so the screen opens ready
         ' for a new folder.
         _Controlador_Pastas.Nova_Linha()

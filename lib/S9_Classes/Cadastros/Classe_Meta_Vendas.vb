@@ -193,9 +193,9 @@ Public Class Classe_Meta_Vendas
     Public Overrides Sub Gravar_Linha()
         If String.IsNullOrWhiteSpace(Linha.Descricao) Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Descrição")
         If Linha.Ordem_Filial = 0 Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Filial")
-        If Not Periodo_Inicio.HasValue Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Período Início")
-        If Not Periodo_Fim.HasValue Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Período Fim")
-        If Linha.Periodo_Fim < Linha.Periodo_Inicio Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Incorreto("Período Fim", "O fim do período não pode ser anterior ao início.")
+        If Not Periodo_Inicio.HasValue Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Data Inicial")
+        If Not Periodo_Fim.HasValue Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Data Final")
+        If Linha.Periodo_Fim < Linha.Periodo_Inicio Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Incorreto("Data Errada", "O fim do período não pode ser anterior ao início.")
 
         Dim Filial = Linha.Ordem_Filial
         Dim Ordem_Atual = Linha.Ordem
@@ -205,7 +205,7 @@ Public Class Classe_Meta_Vendas
         End Using
         Dim Conflito = Outras.FirstOrDefault(Function(M) Periodos_Cruzam(M.Periodo_Inicio, M.Periodo_Fim, Linha.Periodo_Inicio, Linha.Periodo_Fim))
         If Conflito IsNot Nothing Then
-            Throw New S9_Excecao.Excecoes.Validacao.Campo_Incorreto("Período Início", "O período coincide com o da meta '" & Conflito.Descricao & "' desta filial.")
+            Throw New S9_Excecao.Excecoes.Validacao.Campo_Incorreto("Data Inicial", "O período coincide com o da meta '" & Conflito.Descricao & "' desta filial.")
         End If
 
         MyBase.Gravar_Linha()

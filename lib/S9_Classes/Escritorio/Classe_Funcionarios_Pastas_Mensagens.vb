@@ -64,14 +64,26 @@ Public Class Classe_Funcionarios_Pastas_Mensagens
         Return Reservados.Any(Function(R) String.Equals(R, If(Nome, "").Trim(), StringComparison.OrdinalIgnoreCase))
     End Function
 
+    ''' <summary>
+    ''' The name under which the screen reads a refused folder name: "Nome da Pasta" (the messages' folder panels, which
+    ''' read a reserved or repeated name as Campo_Incorreto) or "Nome" (the folders maintenance, which reads every refusal
+    ''' of the name as Campo_Obrigatorio_Branco).
+    ''' </summary>
+    Public Property Campo_Nome As String = "Nome da Pasta"
+
+    Private Function Nome_Recusado(Mensagem As String) As Exception
+        If Campo_Nome = "Nome" Then Return New Campo_Obrigatorio_Branco(Campo_Nome, Mensagem)
+        Return New Campo_Incorreto(Campo_Nome, Mensagem)
+    End Function
+
     ''' <summary>Writes the folder (a renamed folder's messages keep being in it); refused without a name, with a reserved one or one he already has.</summary>
     Public Overrides Sub Gravar_Linha()
         Dim Nome = If(Linha.Nome, "").Trim()
-        If Nome = "" Then Throw New Campo_Obrigatorio_Branco("Nome da Pasta", "Informe o nome da pasta.")
-        If Nome_Reservado(Nome) Then Throw New Campo_Incorreto("Nome da Pasta", "O nome '" & Nome & "' é de uma pasta do sistema.")
+        If Nome = "" Then Throw New Campo_Obrigatorio_Branco(Campo_Nome, "Informe o nome da pasta.")
+        If Nome_Reservado(Nome) Then Throw Nome_Recusado("O nome '" & Nome & "' é de uma pasta do sistema.")
         Dim Funcionario = Linha.Ordem_Funcionario, Ordem = Linha.Ordem
         If Contexto_Linha.Set(Of Funcionarios_Pastas_Mensagens)().Any(Function(P) P.Ordem_Funcionario = Funcionario AndAlso P.Nome = Nome AndAlso P.Ordem <> Ordem) Then
-            Throw New Campo_Incorreto("Nome da Pasta", "Já existe uma pasta com o nome '" & Nome & "'.")
+            Throw Nome_Recusado("Já existe uma pasta com o nome '" & Nome & "'.")
         End If
         If Ordem <> 0 Then
             Dim Nome_Anterior = Contexto_Linha.Set(Of Funcionarios_Pastas_Mensagens)().AsNoTracking().Where(Function(P) P.Ordem = Ordem).Select(Function(P) P.Nome).FirstOrDefault()

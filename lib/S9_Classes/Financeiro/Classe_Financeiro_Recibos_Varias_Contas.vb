@@ -53,7 +53,8 @@ Public Class Classe_Financeiro_Recibos_Varias_Contas
         If Cliente = 0 Then Throw New Campo_Obrigatorio_Branco("Cliente")
         Dim Efetivados = Tipo_Efetivacao <> Efetivado_Opcoes.Nao_efetivados
         Dim Abertos = Tipo_Efetivacao <> Efetivado_Opcoes.Efetivados
-        If Efetivados AndAlso (Data_Recebimento_Inicial Is Nothing OrElse Data_Recebimento_Final Is Nothing) Then Throw New Campo_Obrigatorio_Branco("Data de Recebimento")
+        If Efetivados AndAlso Data_Recebimento_Inicial Is Nothing Then Throw New Campo_Obrigatorio_Branco("Data Recebimento Inicial")
+        If Efetivados AndAlso Data_Recebimento_Final Is Nothing Then Throw New Campo_Obrigatorio_Branco("Data Recebimento Final")
 
         Dim Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber)
         Dim Aberto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
