@@ -1,6 +1,7 @@
 Imports System.Collections.ObjectModel
 Imports System.Collections.Specialized
 Imports System.Data.Entity
+Imports System.Data.Entity.Core.Objects
 Imports System.Data.Entity.Infrastructure
 Imports System.Linq.Expressions
 Imports System.Reflection
@@ -373,7 +374,7 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
     End Sub
 
     ''' <summary>
-    ''' Reads one page of the search into Lista and raises Pesquisa_Concluida.
+    ''' Reads one page of the search into Lista, its rows as stored, and raises Pesquisa_Concluida.
     ''' Consulta: the search; Nothing repeats the last one. Pagina: 1 and up; 0 repeats the
     ''' current page. Atualizar: a repeated search is built again in a fresh list context, so
     ''' rows changed elsewhere show their stored values. Sem_Rastreamento: the rows are read only (not written by
@@ -416,10 +417,12 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
                 Leitura = Paginar(Leitura, (Pagina - 1) * _Qtde_Por_Pagina, _Qtde_Por_Pagina + 1)
             End If
 
+            Dim Guardadas = Linhas_Guardadas()
             Dim Linhas As New List(Of Object)
             For Each Item In Leitura
                 Linhas.Add(Item)
             Next
+            Ler_Gravadas(Linhas, Guardadas)
 
             Dim Ultima = _Qtde_Por_Pagina <= 0 OrElse Linhas.Count <= _Qtde_Por_Pagina
             If Not Ultima Then Linhas.RemoveAt(Linhas.Count - 1)
@@ -554,6 +557,23 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
     Private Shared Function Criar_Lista(Tipo As Type) As IList
         Return DirectCast(Activator.CreateInstance(GetType(ObservableCollection(Of )).MakeGenericType(Tipo)), IList)
     End Function
+
+    ''' <summary>The rows the list's context keeps unchanged (none before its first search).</summary>
+    Private Function Linhas_Guardadas() As HashSet(Of Object)
+        If _Contexto_Lista Is Nothing Then Return New HashSet(Of Object)
+        Return New HashSet(Of Object)(DirectCast(_Contexto_Lista, IObjectContextAdapter).ObjectContext.ObjectStateManager.
+            GetObjectStateEntries(EntityState.Unchanged).Where(Function(E) Not E.IsRelationship).Select(Function(E) E.Entity))
+    End Function
+
+    ''' <summary>
+    ''' A search shows its rows as stored: a row read that the list's context already kept unchanged (read by an earlier
+    ''' search, written since through the row's context or by another controller) is read again from the database, where
+    ''' Entity Framework gives back the copy it keeps; a row changed in the list and not yet written keeps its changes.
+    ''' </summary>
+    Private Sub Ler_Gravadas(Linhas As List(Of Object), Guardadas As HashSet(Of Object))
+        Dim Antigas = Linhas.Where(Function(L) Guardadas.Contains(L)).ToList()
+        If Antigas.Count > 0 Then DirectCast(_Contexto_Lista, IObjectContextAdapter).ObjectContext.Refresh(RefreshMode.StoreWins, Antigas)
+    End Sub
 
     Private Shared Function Paginar(Consulta As IQueryable, Pular As Integer, Ler As Integer) As IQueryable
         Dim Tipo = Consulta.ElementType

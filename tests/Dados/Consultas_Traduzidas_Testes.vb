@@ -14,10 +14,16 @@ Public Class Consultas_Traduzidas_Testes
         Return Servidor(Acao).Comandos
     End Function
 
-    ''' <summary>Runs Acao as Comandos does; gives the server with what it was sent.</summary>
-    Friend Shared Function Servidor(Acao As Action) As Sem_Servidor
+    ''' <summary>
+    ''' Runs Acao as Comandos does, the reads of the tables of Linhas answered with their rows; gives the server with what
+    ''' it was sent.
+    ''' </summary>
+    Friend Shared Function Servidor(Acao As Action, Optional Linhas As Dictionary(Of String, List(Of Dictionary(Of String, Object))) = Nothing) As Sem_Servidor
         Dim Conexao = Ambiente.Banco_Dados.Conexao_Shop9, Filial = Ambiente.Filial_Atual.Instancia, Usuario = Ambiente.Usuario_Atual.Instancia
         Using Servidor_Usado As New Sem_Servidor
+            For Each Tabela In If(Linhas, New Dictionary(Of String, List(Of Dictionary(Of String, Object))))
+                Servidor_Usado.Linhas.Add(Tabela.Key, Tabela.Value)
+            Next
             Try
                 Ambiente.Banco_Dados.Conexao_Shop9 = Sem_Servidor.Conexao
                 Ambiente.Filial_Atual.Instancia = New Filiais With {.Ordem = 3}

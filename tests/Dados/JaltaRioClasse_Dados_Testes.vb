@@ -2,6 +2,8 @@ Imports System.Data.Entity
 Imports System.Data.Entity.Infrastructure
 Imports JaltaRio_Classe_Dados
 Imports JaltaRio_Classe_Dados.Excecoes
+Imports S9_Classe_Dados
+Imports S9_Classes
 Imports Xunit
 
 Public Class JaltaRioClasse_Dados_Testes
@@ -132,6 +134,24 @@ Public Class JaltaRioClasse_Dados_Testes
 
         Dados.Lista.Remove(Linha)
         Assert.Equal(EntityState.Detached, Dados.Contexto_Lista.Entry(Linha).State)
+    End Sub
+
+    <Fact>
+    Public Sub Pesquisa_Repetida_Depois_De_Gravar_Mostra_O_Que_Foi_Gravado()
+        Dim Gravado As New Dictionary(Of String, Object) From {{"Ordem", 1}, {"Codigo", "1"}, {"Nome", "Vista"}}
+        Dim Nomes As New List(Of String)
+        Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                  Dim Centros As New Classe_Centro_Custo
+                                                  Centros.Pesquisar("")
+                                                  Nomes.Add(Centros.Lista.Cast(Of Centro_Custo)().Single().Nome)
+                                                  Assert.True(Centros.Acha1(1, True))
+                                                  Centros.Linha.Nome = "Prazo"
+                                                  Centros.Gravar_Linha()
+                                                  Gravado("Nome") = "Prazo"
+                                                  Centros.Pesquisar("")
+                                                  Nomes.Add(Centros.Lista.Cast(Of Centro_Custo)().Single().Nome)
+                                              End Sub, New Dictionary(Of String, List(Of Dictionary(Of String, Object))) From {{"Centro_Custo", New List(Of Dictionary(Of String, Object)) From {Gravado}}})
+        Assert.Equal({"Vista", "Prazo"}, Nomes)
     End Sub
 
     <Fact>

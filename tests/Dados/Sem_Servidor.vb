@@ -9,7 +9,8 @@ Imports S9_Classe_Dados
 ''' Runs the program's own data access with no server: while it is in use, a connection to the server "sem_servidor"
 ''' (Conexao) is taken as open and its database as existing; every query Entity Framework sends on it is kept in
 ''' Comandos, as SQL Server would get it (its values in Valores: an insert's by column, with the new key as Ordem), and
-''' answered with no rows; a save's row inserted gets a new key, the others are taken as written.
+''' answered with no rows (a read of a table of Linhas with its rows); a save's row inserted gets a new key, the others
+''' are taken as written.
 ''' </summary>
 Public Class Sem_Servidor
     Implements IDbConnectionInterceptor, IDbCommandInterceptor, IDbTransactionInterceptor, IDisposable
@@ -33,6 +34,8 @@ Public Class Sem_Servidor
 
     Public ReadOnly Property Comandos As New List(Of String)
     Public ReadOnly Property Valores As New List(Of Dictionary(Of String, Object))
+    ''' <summary>The rows a read of a table gets (by table), each by column; a column not given is read as NULL.</summary>
+    Public ReadOnly Property Linhas As New Dictionary(Of String, List(Of Dictionary(Of String, Object)))
     Private _Ultima_Chave As Integer
 
     Public Sub New()
@@ -71,6 +74,7 @@ Public Class Sem_Servidor
     ''' <summary>No rows; an aggregate (Sum, Any ...) reads its one row: nothing summed (NULL), nothing found (False); an insert its new key.</summary>
     Private Function Resposta(Sql As String) As DbDataReader
         Dim Tabela As New DataTable
+        Dim Lida = Regex.Match(Sql, "FROM \[dbo\]\.\[(\w+)\]").Groups(1).Value
         If Sql.StartsWith("INSERT") Then
             Tabela.Columns.Add("Ordem", GetType(Integer))
             _Ultima_Chave += 1
@@ -82,6 +86,12 @@ Public Class Sem_Servidor
         ElseIf Sql.StartsWith("SELECT " & vbCrLf & "    [GroupBy1].[A1] AS [C1]") Then
             Tabela.Columns.Add("C1")
             Tabela.Rows.Add(DBNull.Value)
+        ElseIf Linhas.ContainsKey(Lida) Then
+            Dim Colunas = Regex.Matches(Sql.Substring(0, Sql.IndexOf("FROM")), "AS \[(\w+)\]").Cast(Of Match)().Select(Function(C) C.Groups(1).Value).ToList()
+            Colunas.ForEach(Sub(C) Tabela.Columns.Add(C, GetType(Object)))
+            For Each Linha In Linhas(Lida)
+                Tabela.Rows.Add(Colunas.Select(Function(C) If(Linha.ContainsKey(C), Linha(C), DBNull.Value)).ToArray())
+            Next
         End If
         Return Tabela.CreateDataReader()
     End Function
