@@ -417,7 +417,7 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
                 Leitura = Paginar(Leitura, (Pagina - 1) * _Qtde_Por_Pagina, _Qtde_Por_Pagina + 1)
             End If
 
-            Dim Guardadas = Linhas_Guardadas()
+            Dim Guardadas = If(Sem_Rastreamento, New HashSet(Of Object), Linhas_Guardadas())
             Dim Linhas As New List(Of Object)
             For Each Item In Leitura
                 Linhas.Add(Item)

@@ -250,8 +250,7 @@ Public Class Classe_Movimento_NFe
     ''' </summary>
     Public Sub Executa_Pesquisa_NFe()
         Inicia_Lista_Nao_Editavel(Movimentos_Sem_Nota(), Sem_Notificacao:=True)
-        ' The notes are read as stored (not the rows the list's context holds), as the sending wrote them.
-        Executa_Pesquisa(Monta_Query_Pro(Contexto_Lista), 1, True, Sem_Rastreamento:=True, Acrescentar:=True)
+        Executa_Pesquisa(Monta_Query_Pro(Contexto_Lista), 1, True, Acrescentar:=True)
     End Sub
 
     ''' <summary>
@@ -596,7 +595,7 @@ Public Class Classe_Movimento_NFe
                 .Ordem_Cli_For = Ordem_Cli_For
                 .Nome_Cli_For = If(Destinatario Is Nothing, "", Destinatario.Nome)
                 Dim XML = Montar_XML_NFe(Nota, UF_Filial(), CStr(Filial.CNPJ), CStr(Filial.Nome), CStr(Filial.IE), Destinatario, Itens, Natureza, CFOP,
-                                         Classe_NFe_Contingencia.Tipo_Emissao_Atual(Identificacao), New Random().Next(1, 99999999), Producao_Filial(),
+                                         Classe_NFe_Contingencia.Tipo_Emissao(Dados_Da_Nota.Contingencia), New Random().Next(1, 99999999), Producao_Filial(),
                                          Function(I) If(Dados.ContainsKey(I), Dados(I), Nothing), Finalidade, Chave_Referenciada, Dados_Da_Nota)
                 .XML_NFe = Assinar_XML(XML, Certificado_Filial(Ordem_Filial)).ToString(SaveOptions.DisableFormatting)
                 .Situacao = ""

@@ -98,9 +98,8 @@ Public Class Classe_NFe_Contingencia
         Return String.Join(Environment.NewLine, Linhas)
     End Function
 
-    ''' <summary>The mode in force for the document in the current branch: the latest change, or normal issuing.</summary>
-    Public Shared Function Tipo_Emissao_Atual(Identificacao_Documento As Identificacao_Documento) As NFe_Tipo_Emissao
-        Dim Ultima = Contingencia_Atual(Identificacao_Documento)
+    ''' <summary>The mode in force given the latest change (Contingencia_Atual): its mode, or normal issuing when none.</summary>
+    Public Shared Function Tipo_Emissao(Ultima As NFe_Contingencia) As NFe_Tipo_Emissao
         If Ultima Is Nothing Then Return NFe_Tipo_Emissao.Normal
         Return CType(CInt(Val(Ultima.Tipo_Contingencia)), NFe_Tipo_Emissao)
     End Function
