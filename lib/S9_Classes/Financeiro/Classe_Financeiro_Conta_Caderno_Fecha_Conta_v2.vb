@@ -205,9 +205,12 @@ Public Class Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2
                 Next
                 Contexto.SaveChanges()
             End If
+            Dim Do_Cliente = Lancamentos.ToLookup(Function(L) L.Ordem_Cli_For)
             If Gerar_Saida Then
+                Dim Ordem_Operacao = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Operacoes)
+                Dim Tipo = Contexto.Set(Of Operacoes)().AsNoTracking().Where(Function(O) O.Ordem = Ordem_Operacao).Select(Function(O) O.Tipo).FirstOrDefault()
                 For Each Fechamento In Fechamentos
-                    Gravar_Saida(Contexto, Fechamento, Lancamentos.Where(Function(L) L.Ordem_Cli_For = Fechamento.Ordem_Cli_For).ToList())
+                    Gravar_Saida(Contexto, Fechamento, Ordem_Operacao, Tipo, Do_Cliente(Fechamento.Ordem_Cli_For).ToList())
                 Next
             End If
             Transacao.Commit()
@@ -215,7 +218,7 @@ Public Class Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2
                 .Cliente_Codigo = If(Clientes.ContainsKey(C.Ordem_Cli_For), Clientes(C.Ordem_Cli_For).Codigo, ""),
                 .Cliente_Nome = If(Clientes.ContainsKey(C.Ordem_Cli_For), Clientes(C.Ordem_Cli_For).Nome, ""),
                 .Conta_Cliente_Codigo = C.Ordem.ToString(), .Conta_Cliente_Ordem = C.Ordem, .Total_Valor_Conta = C.Valor_Total,
-                .Total_Peso_Conta = Lancamentos.Where(Function(L) L.Ordem_Cli_For = C.Ordem_Cli_For).Sum(Function(L) If(L.Tipo_Operacao = "E", -1D, 1D) * L.Qtde_Base)}).ToList()
+                .Total_Peso_Conta = Do_Cliente(C.Ordem_Cli_For).Sum(Function(L) If(L.Tipo_Operacao = "E", -1D, 1D) * L.Qtde_Base)}).ToList()
         End Using
     End Sub
 
@@ -280,14 +283,13 @@ Public Class Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2
     End Function
 
     ''' <summary>
-    ''' The exit movement of a customer's close (Fechamento) under the operation chosen (Detalhe_Operacoes, its kind), of
+    ''' The exit movement of a customer's close (Fechamento) under the operation chosen (Ordem_Operacao, of kind Tipo), of
     ''' the close's value and with the entries' products and quantities (returns taken off) at their closed values as its
     ''' items; not effected in stock (the goods left with the entries), with its search row as every movement's, and the
     ''' close's receivable (when written) as its financial part.
     ''' </summary>
-    Private Sub Gravar_Saida(Contexto As S9DbContext, Fechamento As Financeiro_Contas, Lancamentos As IList(Of View_Financeiro_Contas_Busca_Conta_Caderno))
-        Dim Ordem_Operacao = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Operacoes)
-        Dim Tipo = Contexto.Set(Of Operacoes)().AsNoTracking().Where(Function(O) O.Ordem = Ordem_Operacao).Select(Function(O) O.Tipo).FirstOrDefault()
+    Private Sub Gravar_Saida(Contexto As S9DbContext, Fechamento As Financeiro_Contas, Ordem_Operacao As Integer, Tipo As String,
+                             Lancamentos As IList(Of View_Financeiro_Contas_Busca_Conta_Caderno))
         Dim Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Tipos_Operacao.Saida))
         Dim Movimento As New Movimento With {.Ordem_Filial = Fechamento.Ordem_Filial, .Ordem_Cli_For = Fechamento.Ordem_Cli_For, .Ordem_Vendedor1 = Fechamento.Ordem_Vendedor1,
                                              .Data = Fechamento.Data_Emissao, .Efetivado_Estoque = False, .Efetivado_Financeiro = Gerar_Receber, .Entrada_Saida = Saida, .Tipo_Operacao = Tipo,

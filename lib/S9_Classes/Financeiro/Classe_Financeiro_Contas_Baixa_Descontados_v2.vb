@@ -33,12 +33,10 @@ Public Class Classe_Financeiro_Contas_Baixa_Descontados_v2
         Dim Ordens = Contas.Cast(Of IFinanceiro_Contas)().Select(Function(C) C.Ordem).ToList()
         If Ordens.Count = 0 Then Exit Sub
         Dim Aberto_Descontado = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Aberto_Descontado)
-        Dim Baixado = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.DESCONTADO)
         Dim Data = Data_Quitacao.Value
 
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
             For Each Conta In Contexto.Set(Of Financeiro_Contas)().Where(Function(C) Ordens.Contains(C.Ordem) AndAlso C.Situacao = Aberto_Descontado AndAlso Not C.Data_Pagamento.HasValue).ToList()
-                Conta.Situacao = Baixado
                 Conta.Data_Pagamento = Data
                 Conta.Valor_Pago = Conta.Valor_Total
                 Conta.Ordem_Plano_Contas3 = Plano

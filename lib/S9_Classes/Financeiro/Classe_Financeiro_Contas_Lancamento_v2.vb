@@ -330,12 +330,7 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
         Dim Aberto = Codigo(Situacao_Conta.Em_Aberto)
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
             Dim Contas = Contexto.Set(Of Financeiro_Contas)()
-            Dim Geradas = Contas.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).ToList()
-            If Baixadas_Desde(Geradas) Then
-                Throw New Campo_Incorreto("Situação", "Contas geradas neste recebimento já foram baixadas; desfaça-as antes.")
-            End If
-            Classe_Formas_Recebimento_Pagamento_v2.Desfazer_Lancamentos(Contexto, Registro, True)
-            Contas.RemoveRange(Geradas)
+            Desfazer_Geradas(Contexto, Registro, "Contas geradas neste recebimento já foram baixadas; desfaça-as antes.")
             For Each Conta In Contas.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento = Registro).ToList()
                 Dim No_Banco = Conta.Situacao = Codigo(Situacao_Conta.Devolvido) AndAlso Conta.Ordem_Fornecedor_Custodia_Desconto <> 0
                 Conta.Valor_Pago -= Conta.Valor_Total_Cobrado
@@ -368,6 +363,19 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
         Return Geradas.Any(Function(C) (C.Situacao <> Aberto OrElse C.Valor_Pago <> 0) AndAlso
                                        Not (C.Situacao = Efetivada AndAlso C.Ordem_Formas_Recebimento_Pagamento = 0))
     End Function
+
+    ''' <summary>
+    ''' Removes, in Contexto, the accounts the settlement Registro made and reverses what else it wrote
+    ''' (Classe_Formas_Recebimento_Pagamento_v2.Desfazer_Lancamentos); Campo_Incorreto (Mensagem) when one of those
+    ''' accounts was settled since (Baixadas_Desde).
+    ''' </summary>
+    Public Shared Sub Desfazer_Geradas(Contexto As S9DbContext, Registro As Integer, Mensagem As String)
+        Dim Contas = Contexto.Set(Of Financeiro_Contas)()
+        Dim Geradas = Contas.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).ToList()
+        If Baixadas_Desde(Geradas) Then Throw New Campo_Incorreto("Situação", Mensagem)
+        Classe_Formas_Recebimento_Pagamento_v2.Desfazer_Lancamentos(Contexto, Registro, True)
+        Contas.RemoveRange(Geradas)
+    End Sub
 
     ''' <summary>A forecast account as the forecast list shows it.</summary>
     Public Class Conta_Prevista_Item

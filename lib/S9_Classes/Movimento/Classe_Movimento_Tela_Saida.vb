@@ -1,6 +1,5 @@
 Imports S9_Ambiente
 Imports S9_Classe_Dados
-Imports S9_Excecao.Excecoes.Validacao
 
 ''' <summary>
 ''' The routines the movement screens share on their movement: Desefetivar undoes what the movement effected.
@@ -37,14 +36,8 @@ Public Class Classe_Movimento_Tela_Saida
     ''' turns into accounts anew. Raises Campo_Incorreto when an account they made was settled since.
     ''' </summary>
     Public Shared Sub Desfazer_Financeiro(Contexto As S9DbContext, Ordem_Movimento As Integer)
-        Dim Contas = Contexto.Set(Of Financeiro_Contas)()
         For Each Registro In Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Where(Function(F) F.Ordem_Movimento = Ordem_Movimento).Select(Function(F) F.Ordem).ToList()
-            Dim Geradas = Contas.Where(Function(C) C.Ordem_Formas_Recebimento_Pagamento_Origem = Registro).ToList()
-            If Classe_Financeiro_Contas_Lancamento_v2.Baixadas_Desde(Geradas) Then
-                Throw New Campo_Incorreto("Situação", "Contas geradas por este movimento já foram baixadas; desfaça-as antes.")
-            End If
-            Classe_Formas_Recebimento_Pagamento_v2.Desfazer_Lancamentos(Contexto, Registro, True)
-            Contas.RemoveRange(Geradas)
+            Classe_Financeiro_Contas_Lancamento_v2.Desfazer_Geradas(Contexto, Registro, "Contas geradas por este movimento já foram baixadas; desfaça-as antes.")
         Next
     End Sub
 
