@@ -34,6 +34,15 @@ Public Class Sem_Servidor
 
     Public ReadOnly Property Comandos As New List(Of String)
     Public ReadOnly Property Valores As New List(Of Dictionary(Of String, Object))
+    ''' <summary>The values of the first insert into Tabela / update of Tabela sent.</summary>
+    Public Function Inserida(Tabela As String) As Dictionary(Of String, Object)
+        Return Valores(Comandos.FindIndex(Function(C) C.StartsWith("INSERT [dbo].[" & Tabela & "](")))
+    End Function
+
+    Public Function Atualizada(Tabela As String) As Dictionary(Of String, Object)
+        Return Valores(Comandos.FindIndex(Function(C) C.StartsWith("UPDATE [dbo].[" & Tabela & "]")))
+    End Function
+
     ''' <summary>The rows the server holds, by table.</summary>
     Public Property Linhas As New Dictionary(Of String, IEnumerable)
     Private _Ultima_Chave As Integer

@@ -32,11 +32,10 @@ Public Class ProdServ_Estoque_Inicial_Testes
                 Inicial.Lista_Tipos.Add(New Classe_ProdServ_Estoque_Inicial_Tipos With {.Lote = "L1", .Quantidade = 3D})
                 Inicial.Efetivar_Estoques_Iniciais().Wait()
             End Sub)
-        Dim Inserida = Function(Tabela As String) Servidor.Valores(Servidor.Comandos.FindIndex(Function(C) C.StartsWith("INSERT [dbo].[" & Tabela & "](")))
 
-        Dim Movimento = Inserida("Movimento"), Item = Inserida("View_Movimento_Prod_Serv"), Lote = Inserida("Prod_Serv_Lote")
-        Assert.Equal(Movimento("Ordem"), Inserida("View_Movimento_Pesquisa")("Ordem"))
-        Dim Lote_Item = Inserida("View_Movimento_Prod_Serv_Lote")
+        Dim Movimento = Servidor.Inserida("Movimento"), Item = Servidor.Inserida("View_Movimento_Prod_Serv"), Lote = Servidor.Inserida("Prod_Serv_Lote")
+        Assert.Equal(Movimento("Ordem"), Servidor.Inserida("View_Movimento_Pesquisa")("Ordem"))
+        Dim Lote_Item = Servidor.Inserida("View_Movimento_Prod_Serv_Lote")
         Assert.Equal({Lote("Ordem"), Item("Ordem"), 3D}, {Lote_Item("Ordem_Prod_Serv_Lote"), Lote_Item("Ordem_Movimento_Prod_Serv"), Lote_Item("Estoque_Efetivado")})
     End Sub
 

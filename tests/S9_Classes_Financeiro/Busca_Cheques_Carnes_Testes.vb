@@ -25,7 +25,7 @@ Public Class Busca_Cheques_Carnes_Testes
     ''' </summary>
     <Fact>
     Public Sub Caixas_Das_Situacoes_Dos_Titulos_No_Banco_Buscam_Os_Seus()
-        Dim Xaml = IO.File.ReadAllText(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Busca_Cheques_Carnes_Testes).Assembly.Location), "..", "..", "..", "..", "src", "Tela_Financeiro_Contas_Busca_v2.xaml"))
+        Dim Xaml = Campos_Ligados_Testes.Fonte("Tela_Financeiro_Contas_Busca_v2.xaml")
         Dim Codigo = Function(S As Situacao_Conta) Classe_Financeiro_Contas_Filtros_v2.Codigo(S)
         Dim Contas = {New Financeiro_Contas With {.Ordem = 1, .Situacao = Codigo(Situacao_Conta.Depositada)},
                       New Financeiro_Contas With {.Ordem = 2, .Situacao = Codigo(Situacao_Conta.EM_CUSTODIA)},

@@ -62,15 +62,14 @@ Public Class Custodia_Desconto_Testes
     <Fact>
     Public Sub Tarifa_Do_Desconto_Sai_Do_Que_O_Banco_Paga_Uma_Vez_So()
         Dim Desconto As New Classe_Financeiro_Contas_Manutencao_Desconto_Cheques_Duplicatas_v2(Pagar_Receber.Receber, Tela_De_Origem.Contas_A_Receber) With {.Valor_Taxa_Reais = 25D}
+        Dim Faturas As New List(Of Financeiro_Contas) From {New Financeiro_Contas With {.Ordem = 1, .Ordem_Cli_For = 7, .Valor_Total = 400D},
+                                                            New Financeiro_Contas With {.Ordem = 2, .Ordem_Cli_For = 7, .Valor_Total = 100D}}
+        Desconto.Preparar_Recebimento(Faturas)
         For Each Detalhe As S9_Utilitarios_Dados.Detalhes_Sub_Tabela In {Desconto.Detalhe_Cli_For, Desconto.Detalhe_Conta_Bancaria, Desconto.Formas_Recebimento_Pagamento.Detalhe_Conta_Bancaria}
             Detalhe.Desabilita_Buscas = True
             Detalhe.Valor_Salvar = 1
         Next
-        Dim Faturas As New List(Of Financeiro_Contas) From {New Financeiro_Contas With {.Ordem = 1, .Ordem_Cli_For = 7, .Valor_Total = 400D},
-                                                            New Financeiro_Contas With {.Ordem = 2, .Ordem_Cli_For = 7, .Valor_Total = 100D}}
         Dim Pago = Desconto.Formas_Recebimento_Pagamento
-        Pago.Insere_Conta_Forma_Pagamento(Faturas)
-        Pago.Desconto = Desconto.Valor_Taxa_Reais
         Pago.Linha.Conta_Bancaria_Valor = Pago.Total_Geral
         Pago.Confirmar_Recebimento(True)
 

@@ -30,8 +30,7 @@ Public Class Financeiro_Ver_Plano_Contas_Testes
         Assert.Contains(Sql, Function(C) C.Contains("WHERE N'3' = [Extent1].[Codigo]"))
 
         ' The list shows the accounts the search reads, by members they have.
-        Dim Tela = IO.File.ReadAllText(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Financeiro_Ver_Plano_Contas_Testes).Assembly.Location),
-                                                       "..", "..", "..", "..", "src", "Tela_Plano_Contas_Nivel2_Basico.xaml"))
+        Dim Tela = Campos_Ligados_Testes.Fonte("Tela_Plano_Contas_Nivel2_Basico.xaml")
         Assert.Contains("ItemsSource=""{Binding Lista}""", Tela)
         Dim Membros = Text.RegularExpressions.Regex.Matches(Tela, "DisplayMemberBinding=""\{Binding (\w+)\}""").Cast(Of Text.RegularExpressions.Match)().
             Select(Function(M) M.Groups(1).Value).Where(Function(M) M <> "Ordem_Filial").ToList()

@@ -52,7 +52,7 @@ Public Class Lancamento_Contas_Testes
     ''' </summary>
     <Fact>
     Public Sub Tipos_Escolhidos_No_Lancamento_Sao_Gravados_E_Encontrados_Pela_Busca()
-        Dim Xaml = IO.File.ReadAllText(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Lancamento_Contas_Testes).Assembly.Location), "..", "..", "..", "..", "src", "Filtro_Contas_Pagar_Receber.xaml"))
+        Dim Xaml = Campos_Ligados_Testes.Fonte("Filtro_Contas_Pagar_Receber.xaml")
         Dim Ligados = {"Combo_Tipo_Conta", "Tipo_Parc"}.Select(Function(Caixa) System.Text.RegularExpressions.Regex.Match(Xaml, "x:Name=""" & Caixa & """ ItemsSource=""\{Binding (\w+)\}""[^>]*SelectedValue=""\{Binding Linha\.(\w+)\}""")).ToList()
         Assert.All(Ligados, Sub(L) Assert.Equal("Tipos", L.Groups(1).Value))
         Assert.Equal({"Tipo", "Tipo_Conta"}, Ligados.Select(Function(L) L.Groups(2).Value))

@@ -272,7 +272,7 @@ Public Class Movimento_Saida_Testes
                                                                 Venda.Nova_Linha()
                                                                 Venda.Gravar()
                                                             End Sub)
-        Assert.Equal("1", Servidor.Valores(Servidor.Comandos.FindIndex(Function(C) C.StartsWith("INSERT [dbo].[Movimento](")))("Versao_Gravacao"))
+        Assert.Equal("1", Servidor.Inserida("Movimento")("Versao_Gravacao"))
         Assert.False(Venda.Linha.Versao_Gravacao.StartsWith("8."))
     End Sub
 

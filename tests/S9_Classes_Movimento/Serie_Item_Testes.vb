@@ -59,14 +59,13 @@ Public Class Serie_Item_Testes
                 Compra.Controlador_Itens.Lista_Adiciona_Linha(Item)
                 Compra.Gravar_Linha()
             End Sub)
-        Dim Inserida = Function(Tabela As String) Servidor.Valores(Servidor.Comandos.FindIndex(Function(C) C.StartsWith("INSERT [dbo].[" & Tabela & "](")))
 
         Assert.Null(Erro)
-        Dim Movimento = Inserida("Movimento"), Linha_Item = Inserida("View_Movimento_Prod_Serv")
-        Dim Lote = Inserida("Prod_Serv_Lote"), Serie = Inserida("Prod_Serv_Serie")
+        Dim Movimento = Servidor.Inserida("Movimento"), Linha_Item = Servidor.Inserida("View_Movimento_Prod_Serv")
+        Dim Lote = Servidor.Inserida("Prod_Serv_Lote"), Serie = Servidor.Inserida("Prod_Serv_Serie")
         Assert.Equal({"L1", "5"}, {Lote("Lote"), Lote("Ordem_Prod_Serv")}.Select(Function(V) CStr(V)))
         Assert.Equal({"S1", "5", "True"}, {Serie("Serie"), Serie("Ordem_Prod_Serv"), Serie("Disponivel")}.Select(Function(V) CStr(V)))
-        For Each Par In {Tuple.Create(Inserida("View_Movimento_Prod_Serv_Lote"), "Ordem_Prod_Serv_Lote", Lote), Tuple.Create(Inserida("View_Movimento_Prod_Serv_Serie"), "Ordem_Prod_Serv_Serie", Serie)}
+        For Each Par In {Tuple.Create(Servidor.Inserida("View_Movimento_Prod_Serv_Lote"), "Ordem_Prod_Serv_Lote", Lote), Tuple.Create(Servidor.Inserida("View_Movimento_Prod_Serv_Serie"), "Ordem_Prod_Serv_Serie", Serie)}
             Assert.Equal(Par.Item3("Ordem"), Par.Item1(Par.Item2))
             Assert.Equal(Linha_Item("Ordem"), Par.Item1("Ordem_Movimento_Prod_Serv"))
             Assert.Equal(Movimento("Ordem"), Par.Item1("Ordem_Movimento"))
@@ -135,10 +134,9 @@ Public Class Serie_Item_Testes
                 Venda.Estoque_Det_De_Item(Item).Salva()
             End Sub, Linhas)
 
-        Dim Atualizado = Function(Tabela As String) Servidor.Valores(Servidor.Comandos.FindIndex(Function(C) C.StartsWith("UPDATE [dbo].[" & Tabela & "]")))
-        Assert.Equal(4D, Atualizado("View_Movimento_Prod_Serv_Lote")("@0"))
-        Assert.Equal(1D, Atualizado("View_Movimento_Prod_Serv_Serie")("@0"))
-        Assert.Equal(False, Atualizado("Prod_Serv_Serie")("@0"))
+        Assert.Equal(4D, Servidor.Atualizada("View_Movimento_Prod_Serv_Lote")("@0"))
+        Assert.Equal(1D, Servidor.Atualizada("View_Movimento_Prod_Serv_Serie")("@0"))
+        Assert.Equal(False, Servidor.Atualizada("Prod_Serv_Serie")("@0"))
     End Sub
 
 End Class
