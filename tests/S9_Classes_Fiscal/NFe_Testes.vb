@@ -217,6 +217,41 @@ Public Class NFe_Testes
         Assert.Equal({"A", "135240000000001", New String("3"c, 44), "<NFe/>"}, {Nota.Situacao, Nota.Protocolo_Autorizacao, Nota.Chave_Acesso, Nota.XML_NFe})
     End Sub
 
+    ''' <summary>Enviar on the batch screen on an authorised note refuses it and leaves it authorised (the XML export takes it).</summary>
+    <Fact>
+    Public Sub Envio_Em_Lote_Recusa_A_Autorizada_Sem_Mudar_A_Nota()
+        Dim Autorizada As New View_Movimento_Resumo_NFe With {.Ordem = 5, .Ordem_Movimento = 7, .Sequencia = 7, .Modelo = "55", .Tipo_Movimento = "S", .Situacao = "A", .Protocolo_Autorizacao = "135260000000777"}
+        Dim Notas As Classe_Movimento_NFe = Nothing
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                                Notas = New Classe_Movimento_NFe(S9_Ambiente.Enumerador.Movimento.Tipo_Movimento.Saida) With {.Item_Selecionado = Autorizada}
+                                                                Notas.Enviar_NFe_Selecionadas(False, Nothing).Wait()
+                                                            End Sub, New Dictionary(Of String, IEnumerable) From {{"View_Movimento_Resumo_NFe", {Autorizada}}})
+        Assert.Equal("Sequência 7: A NF-e já está autorizada.", Assert.Single(Notas.Lista_Erros))
+        Assert.Equal("A", Autorizada.Situacao)
+        Assert.DoesNotContain(Servidor.Comandos, Function(C) C.StartsWith("UPDATE"))
+    End Sub
+
+    ''' <summary>
+    ''' A sale's note that fails before it is generated (the sale has no items) writes its error on no note: not on the note
+    ''' of the sale sent before from the same screen, which the controller still holds.
+    ''' </summary>
+    <Fact>
+    Public Sub Erro_Da_Nota_Nao_Vai_Para_A_Nota_Da_Venda_Anterior()
+        Dim Anterior As New View_Movimento_Resumo_NFe With {.Ordem = 5, .Ordem_Movimento = 7, .Modelo = "55", .Tipo_Movimento = "S", .Situacao = "X"}
+        Dim NFe As Classe_Movimento_NFe = Nothing
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                                Dim Venda As New Classe_Movimento_Saida_Tela_Saida(True)
+                                                                Venda.Linha = New Movimento With {.Ordem = 8, .Sequencia = 8}
+                                                                Venda.Linha_Nova = False
+                                                                NFe = Venda.Controlador_Movimento_NFe
+                                                                Assert.True(NFe.Acha1(7, S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe))
+                                                                Assert.False(NFe.Enviar_NFe_Movimento(S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe).Result)
+                                                            End Sub, New Dictionary(Of String, IEnumerable) From {{"View_Movimento_Resumo_NFe", {Anterior}}})
+        Assert.Equal("A movimentação não tem itens.", Assert.Single(NFe.Lista_Erros))
+        Assert.Equal("X", NFe.Linha.Situacao)
+        Assert.DoesNotContain(Servidor.Comandos, Function(C) C.StartsWith("UPDATE"))
+    End Sub
+
     <Fact>
     Public Sub Nota_Complementar_Refere_A_Nota_De_Origem()
         Dim Nota As New View_Movimento_Resumo_NFe With {.Modelo = "55", .Serie = "1", .Numero = 14, .Tipo_Movimento = "S", .Data_Emissao = New Date(2024, 5, 2)}

@@ -371,7 +371,8 @@ Public Class Classe_Movimento_NFe
                                     End If
                                 Catch ex As Exception
                                     Erros.Add("Sequência " & Nota.Sequencia & ": " & ex.Message)
-                                    If Gerada.Ordem <> 0 Then Gravar_Situacao(Gerada, "E", ex.Message)
+                                    ' An authorised note refused is left as it was.
+                                    If Gerada.Ordem <> 0 AndAlso Gerada.Situacao <> "A" Then Gravar_Situacao(Gerada, "E", ex.Message)
                                     RaiseEvent Erro(ex)
                                 End Try
                                 ' The grid's row shows what the sending wrote (situation, protocol, key, XML).
@@ -730,7 +731,8 @@ Public Class Classe_Movimento_NFe
                                                         Enviar_Autorizacao(Linha)
                                                         Return Nothing
                                                     Catch ex As Exception
-                                                        If Linha IsNot Nothing AndAlso Linha.Ordem <> 0 Then Gravar_Situacao(Linha, "E", ex.Message)
+                                                        ' Only the movement's own note takes the error: Linha may still hold the note sent before.
+                                                        If Linha IsNot Nothing AndAlso Linha.Ordem <> 0 AndAlso Linha.Ordem_Movimento = _Controlador_Movimento?.Linha?.Ordem Then Gravar_Situacao(Linha, "E", ex.Message)
                                                         Return ex
                                                     End Try
                                                 End Function)
