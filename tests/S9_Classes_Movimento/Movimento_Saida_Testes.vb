@@ -349,4 +349,28 @@ Public Class Movimento_Saida_Testes
             End Sub, New Dictionary(Of String, IEnumerable) From {{"Movimento_Documentos_Fiscais", {Nota_101}}})
     End Sub
 
+    ''' <summary>Two sales in a row on one screen: the second's NF-e asks its own exit date, not the first's 21/12 15:45.</summary>
+    <Fact>
+    Public Sub Cada_Venda_Da_Tela_Pede_A_Sua_Data_De_Saida()
+        Dim Pedidos As Integer = 0
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Venda As New Classe_Movimento_Saida_Tela_Saida(True)
+                Venda.Nova_Linha()
+                Dim NFe = Venda.Controlador_Movimento_NFe
+                ' The date dialog's OK.
+                AddHandler Venda.Chama_Tela_Data_Saida_NFe, Sub()
+                                                                 Pedidos += 1
+                                                                 NFe.Dados_Hora_Saida_NFe.Data_Saida_Sem_Hora = #12/21/2026#
+                                                                 NFe.Dados_Hora_Saida_NFe.Hora_Saida = "15:45"
+                                                                 NFe.Dados_Hora_Saida_NFe.Preenchido = True
+                                                             End Sub
+                NFe.Enviar_NFe_Movimento(S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe).Wait()
+                Venda.Nova_Linha()
+                Assert.Null(NFe.Dados_Hora_Saida_NFe.Data_Hora())
+                NFe.Enviar_NFe_Movimento(S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe).Wait()
+            End Sub)
+        Assert.Equal(2, Pedidos)
+    End Sub
+
 End Class

@@ -689,6 +689,14 @@ Public MustInherit Class Classe_Movimento
             _Controlador_Documentos_Fiscais.Nota_Consumidor = Nothing
         End If
         If _Controlador_Formas_Recebimento_Pagamento IsNot Nothing Then _Controlador_Formas_Recebimento_Pagamento.Nova_Linha()
+        ' The new movement's note asks its own exit date.
+        If _Controlador_Movimento_NFe IsNot Nothing Then
+            With _Controlador_Movimento_NFe.Dados_Hora_Saida_NFe
+                .Preenchido = False
+                .Data_Saida_Sem_Hora = Nothing
+                .Hora_Saida = ""
+            End With
+        End If
         Linha.Entrada_Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Entrada_Saida_Enum))
         If _Controlador_Operacoes IsNot Nothing AndAlso _Controlador_Operacoes.Linha IsNot Nothing Then Linha.Tipo_Operacao = _Controlador_Operacoes.Linha.Tipo
         Controlador_Itens.Controlador_Movimento = Me
