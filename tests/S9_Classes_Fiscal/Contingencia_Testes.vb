@@ -34,4 +34,25 @@ Public Class Contingencia_Testes
         Assert.Equal("", Classe_NFe_Contingencia.Aviso_Contingencia(NFe_Tipo_Emissao.Normal, NFe_Tipo_Emissao.Normal))
     End Sub
 
+    ''' <summary>
+    ''' In SVC-AN contingency the notes go to the SVC-AN address saved on the web services screen, and back in normal
+    ''' issuing to the normal one.
+    ''' </summary>
+    <Fact>
+    Public Sub Notas_Vao_Aos_Enderecos_Do_Modo_Da_Filial()
+        Dim Normal As New NFe_WebServices With {.Ordem = 1, .Modelo = "55", .Tipo_Emissao = NFe_Tipo_Emissao.Normal, .Servico = "Autorizacao_NFe", .URL = "https://nfe.sefaz.sp.gov.br/NFeAutorizacao4"}
+        Dim SVC As New NFe_WebServices With {.Ordem = 2, .Modelo = "55", .Tipo_Emissao = NFe_Tipo_Emissao.SVC_AN, .Servico = "Autorizacao_NFe", .URL = "https://www.svc.fazenda.gov.br/NFeAutorizacao4"}
+        Dim Usados As New List(Of String)
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Filial = S9_Ambiente.Ambiente.Filial_Atual.Instancia
+                Classe_NFe_Contingencia.Aplicar(Filial, New NFe_Contingencia With {.Modelo = "55", .Tipo_Contingencia = CStr(CInt(NFe_Tipo_Emissao.SVC_AN))})
+                Call New Classe_NFe_WebServices(Filial.NFe_Tipo_Emissao, S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe).Atualiza_Ambiente_WebServices()
+                Usados.Add(Classe_NFe_WebServices.Endereco("55", "Autorizacao_NFe"))
+                Classe_NFe_Contingencia.Aplicar(Filial, New NFe_Contingencia With {.Modelo = "55", .Tipo_Contingencia = CStr(CInt(NFe_Tipo_Emissao.Normal))})
+                Usados.Add(Classe_NFe_WebServices.Endereco("55", "Autorizacao_NFe"))
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"NFe_WebServices", {Normal, SVC}}})
+        Assert.Equal({SVC.URL, Normal.URL}, Usados)
+    End Sub
+
 End Class

@@ -13,6 +13,7 @@ Public Class Classe_NFe_WebServices
     ''' <summary>The list was written: Erro when it failed, and how many addresses changed.</summary>
     Public Shadows Event Gravar_Lista_Concluido(sender As Object, Erro As Exception, Quantidade_Alteracoes As Integer)
 
+    ''' <summary>The addresses in use by model, issuing mode and service; _Modelos_Lidos holds the models and modes read.</summary>
     Private Shared ReadOnly _Enderecos As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
     Private Shared ReadOnly _Modelos_Lidos As New HashSet(Of String)
 
@@ -169,36 +170,32 @@ Public Class Classe_NFe_WebServices
     Private Sub Atualizar_Enderecos()
         SyncLock _Enderecos
             For Each W In Lista.OfType(Of NFe_WebServices)()
-                _Enderecos(Chave(W.Modelo, W.Servico)) = W.URL
+                _Enderecos(Chave(W.Modelo, W.Tipo_Emissao, W.Servico)) = W.URL
             Next
         End SyncLock
     End Sub
 
-    Private Shared Function Chave(Modelo As String, Servico As String) As String
-        Return Modelo & "|" & Servico
+    Private Shared Function Chave(Modelo As String, Tipo_Emissao As Integer, Servico As String) As String
+        Return Modelo & "|" & Tipo_Emissao & "|" & Servico
     End Function
 
     ''' <summary>
-    ''' The address in use of a service of the model ("" when none was given): the first time one of the model is asked
-    ''' for, the addresses written for the current branch's state and issuing mode are read.
+    ''' The address in use of a service of the model ("" when none was given), for the current branch's issuing mode of
+    ''' the model (normal without a branch): the first time one of the model and mode is asked for, the addresses written
+    ''' for the branch's state and that mode are read.
     ''' </summary>
     Public Shared Function Endereco(Modelo As String, Servico As String) As String
+        Dim Filial = Ambiente.Filial_Atual.Instancia
+        Dim NFCe As Boolean = Modelo = "65"
+        Dim Tipo As Integer = If(Filial Is Nothing, 0, CInt(If(NFCe, Filial.NFCe_Tipo_Emissao, Filial.NFe_Tipo_Emissao)))
+        If Tipo = 0 Then Tipo = 1
         SyncLock _Enderecos
-            If Not _Modelos_Lidos.Contains(Modelo) Then
-                Ler_Enderecos(Modelo)
-                _Modelos_Lidos.Add(Modelo)
+            If _Modelos_Lidos.Add(Modelo & "|" & Tipo) AndAlso Filial IsNot Nothing Then
+                Call New Classe_NFe_WebServices(Tipo, If(NFCe, Identificacao_Documento.NFCe, Identificacao_Documento.NFe)).Atualizar_Enderecos()
             End If
             Dim URL As String = Nothing
-            Return If(_Enderecos.TryGetValue(Chave(Modelo, Servico), URL), URL, "")
+            Return If(_Enderecos.TryGetValue(Chave(Modelo, Tipo, Servico), URL), URL, "")
         End SyncLock
     End Function
-
-    ''' <summary>Puts in use the addresses written for the model, the current branch's state and its issuing mode (none without a branch).</summary>
-    Private Shared Sub Ler_Enderecos(Modelo As String)
-        Dim Filial = Ambiente.Filial_Atual.Instancia
-        If Filial Is Nothing Then Exit Sub
-        Dim NFCe As Boolean = Modelo = "65"
-        Call New Classe_NFe_WebServices(If(NFCe, Filial.NFCe_Tipo_Emissao, Filial.NFe_Tipo_Emissao), If(NFCe, Identificacao_Documento.NFCe, Identificacao_Documento.NFe)).Atualizar_Enderecos()
-    End Sub
 
 End Class
