@@ -33,4 +33,27 @@ Public Class NFSe_Testes
         Assert.Throws(Of InvalidOperationException)(Function() Classe_Movimento_NFSe.Montar_XML_RPS(Nota, New Movimento_Dados_NFSe, Servicos, Nothing, "", ""))
     End Sub
 
+    ''' <summary>
+    ''' Two movements in a row on one screen: the NFS-e data opened for the second (its number written on the data row
+    ''' held, then given to the controller, as the movement screens do) are new, not the first's item 14.01 and ISS 5 %.
+    ''' </summary>
+    <Fact>
+    Public Sub Cada_Movimento_Tem_Os_Seus_Dados_Da_NFSe()
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {{"Movimento_Dados_NFSe", {New Movimento_Dados_NFSe With {.Ordem = 4, .Ordem_Movimento = 1, .Item_Lista_Servico = "14.01", .Aliquota_ISS = 5D}}}}
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Movimento As New Classe_Movimento_Saida_Tela_Saida(True)
+                Movimento.Linha = New Movimento With {.Ordem = 1}
+                Movimento.Linha_Nova = False
+                Dim Dados = Movimento.Controlador_Dados_NFSe
+                Assert.Equal("14.01", Dados.Linha.Item_Lista_Servico)
+                Movimento.Linha = New Movimento With {.Ordem = 2}
+                Linhas("Movimento_Dados_NFSe") = New List(Of Movimento_Dados_NFSe)
+                Dados.Linha.Ordem_Movimento = Movimento.Linha.Ordem
+                Dados.Ordem_Movimento = Movimento.Linha.Ordem
+                Assert.Equal({0, 2}, {Dados.Linha.Ordem, Dados.Linha.Ordem_Movimento})
+                Assert.Null(Dados.Linha.Item_Lista_Servico)
+            End Sub, Linhas)
+    End Sub
+
 End Class

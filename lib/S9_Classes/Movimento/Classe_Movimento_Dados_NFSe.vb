@@ -19,8 +19,10 @@ Public Class Classe_Movimento_Dados_NFSe
             Return _Ordem_Movimento
         End Get
         Set(value As Integer)
+            ' The data read stay only for the same movement (the screens write the new movement's number on the row first).
+            Dim Mesmo_Movimento As Boolean = value = _Ordem_Movimento
             _Ordem_Movimento = value
-            If Linha IsNot Nothing AndAlso Linha.Ordem <> 0 AndAlso Linha.Ordem_Movimento = value Then Exit Property
+            If Mesmo_Movimento AndAlso Linha IsNot Nothing AndAlso Linha.Ordem <> 0 AndAlso Linha.Ordem_Movimento = value Then Exit Property
             If value = 0 OrElse Not Acha1(Function(D) D.Ordem_Movimento = value, Nothing, True) Then
                 Nova_Linha()
                 Linha.Ordem_Movimento = value
