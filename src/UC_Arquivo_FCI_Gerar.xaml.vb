@@ -77,7 +77,17 @@ Public Class UC_Arquivo_FCI_Gerar
 
     Private Sub Gerar_Arquivo_FCI()
 
-        Controlador.Gerar_Arquivo_FCI()
+        ' A refusal is shown as the add button's are; a blank destination folder marks its box.
+        Try
+            Controlador.Gerar_Arquivo_FCI()
+        Catch ex As Exception
+            Dim Controle_Erro As Control = B_Gerar_Arquivo
+            If TypeOf ex Is Campo_Obrigatorio_Branco Then
+                Controle_Erro = Gravar_Destino
+                Gravar_Destino.Mensagem_Erro = ex.Message
+            End If
+            Dialogo.Exibir(Tela_Pai.Tela_Raiz_Arquivo_FCI, Tela_Pai.Tela_Em_Si_Arquivo_FCI, "Atenção", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Médio, Nothing, Controle_Erro, Nothing, "", TextAlignment.Center, False, True, False)
+        End Try
 
     End Sub
 
