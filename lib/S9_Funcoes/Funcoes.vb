@@ -257,15 +257,15 @@ Public Module Funcoes
     ''' <summary>Menu helpers.</summary>
     Public Class Menus
         ''' <summary>The key, in capitals, of the menu item a click came from (the item itself or the one holding the
-        ''' clicked part): the item's name, else its Tag, else the name or Tag of the element its header is (an item
-        ''' written as a TextBlock "Menu_Configurar_Tela" gives "MENU_CONFIGURAR_TELA").</summary>
+        ''' clicked part): the name of the element its header is, else the item's name, else its Tag, else its header's Tag
+        ''' (an item written as a TextBlock "Menu_Configurar_Tela" gives "MENU_CONFIGURAR_TELA", the item named or not).</summary>
         Public Shared Function Retorna_Menu_Clicado(Origem As Object) As String
             Dim Atual As DependencyObject = TryCast(Origem, DependencyObject)
             While Atual IsNot Nothing
                 If TypeOf Atual Is MenuItem Then
                     Dim Item = DirectCast(Atual, MenuItem)
                     Dim Cabecalho = TryCast(Item.Header, FrameworkElement)
-                    Return Chave_Menu(Item.Name, Item.Tag, If(Cabecalho Is Nothing, Nothing, Cabecalho.Name), If(Cabecalho Is Nothing, Nothing, Cabecalho.Tag))
+                    Return Chave_Menu(If(Cabecalho Is Nothing, Nothing, Cabecalho.Name), Item.Name, Item.Tag, If(Cabecalho Is Nothing, Nothing, Cabecalho.Tag))
                 End If
                 Atual = If(TypeOf Atual Is Visual, VisualTreeHelper.GetParent(Atual), LogicalTreeHelper.GetParent(Atual))
             End While
