@@ -349,4 +349,29 @@ Public Class Movimento_Saida_Testes
             End Sub, New Dictionary(Of String, IEnumerable) From {{"Movimento_Documentos_Fiscais", {Nota_101}}})
     End Sub
 
+    ''' <summary>
+    ''' On the consumer note screen, sale 101 opened after 103 was saved shows its own note (101's row), not 103's held
+    ''' since, and GRAVAR NOTA writes that row.
+    ''' </summary>
+    <Fact>
+    Public Sub Venda_Aberta_Mostra_E_Grava_A_Sua_Nota_Ao_Consumidor()
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {
+            {"Movimento", {New Movimento With {.Ordem = 1, .Sequencia = 101, .Ordem_Filial = 3, .Entrada_Saida = "S"}}},
+            {"Movimento_Documentos_Fiscais", {New Movimento_Documentos_Fiscais With {.Ordem = 4, .Ordem_Movimento = 1, .Modelo = "02", .Serie = "1", .Numero = "101"}}}}
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Venda As New Classe_Movimento_Saida_Tela_Saida(True)
+                Venda.Nova_Linha()
+                Venda.Controlador_Documentos_Fiscais.Nota_Consumidor = New Movimento_Documentos_Fiscais With {.Ordem = 6, .Ordem_Movimento = 3, .Modelo = "02", .Numero = "103"}
+                Assert.True(Venda.Acha1(1L))
+                Assert.Equal("101", Venda.Controlador_Documentos_Fiscais.Nota_Consumidor.Numero)
+                Venda.Controlador_Documentos_Fiscais.Nota_Consumidor.Serie = "2"
+                Venda.Gravar_Dados_Nota_Consumidor()
+            End Sub, Linhas)
+
+        Dim Gravada = Servidor.Atualizada("Movimento_Documentos_Fiscais")
+        Assert.Contains(4, Gravada.Values.OfType(Of Integer)())
+        Assert.Contains("2", Gravada.Values.OfType(Of String)())
+    End Sub
+
 End Class

@@ -698,7 +698,8 @@ Public MustInherit Class Classe_Movimento
 
     ''' <summary>
     ''' Reads the movement with its items and fiscal documents, its operation and its customer or supplier (Controlador_Cli_For);
-    ''' a settlement already held takes the movement's own (Controlador_Formas_Recebimento_Pagamento.Acha1).
+    ''' a settlement already held takes the movement's own (Controlador_Formas_Recebimento_Pagamento.Acha1), and a consumer
+    ''' note the screen holds the movement's own (Inicializa_Nota_Consumidor).
     ''' </summary>
     Public Overrides Function Acha1(Ordem As Long, Optional Incluir As String() = Nothing, Optional Novo_Contexto As Boolean = False) As Boolean
         If Not MyBase.Acha1(Ordem, Incluir, Novo_Contexto) Then Return False
@@ -707,6 +708,7 @@ Public MustInherit Class Classe_Movimento
         Controlador_Itens.Controlador_Movimento = Me
         Controlador_Itens.Pesquisar()
         Controlador_Documentos_Fiscais.Pesquisar(Linha.Ordem)
+        If Controlador_Documentos_Fiscais.Nota_Consumidor IsNot Nothing Then Controlador_Documentos_Fiscais.Inicializa_Nota_Consumidor()
         RaiseEvent Controlador_Itens_Pesquisa_Concluida()
         ' The row keeps who held the movement when it was read (the screen decides by it); the
         ' current employee takes it now when it was free, or waits in its queue.
