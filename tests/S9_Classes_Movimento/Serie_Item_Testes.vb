@@ -139,4 +139,30 @@ Public Class Serie_Item_Testes
         Assert.Equal(False, Servidor.Atualizada("Prod_Serv_Serie")("@0"))
     End Sub
 
+    ''' <summary>
+    ''' A sale's stock effected with the ESTOQUE button is effected on its search row too, which the movement searches and
+    ''' the cashier's list of sales to receive read.
+    ''' </summary>
+    <Fact>
+    Public Sub Estoque_Efetivado_Pelo_Botao_Marca_A_Linha_De_Pesquisa()
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {
+            {"View_Movimento_Prod_Serv", {New View_Movimento_Prod_Serv With {.Ordem = 11, .Ordem_Movimento = 5, .Ordem_Prod_Serv = 5, .Quantidade = 4D}}},
+            {"Movimento", {New Movimento With {.Ordem = 5}}},
+            {"View_Movimento_Pesquisa", {New View_Movimento_Pesquisa With {.Ordem = 5, .Ordem_Movimento = 5}}}}
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Venda As New Classe_Movimento_Saida_Tela_Saida
+                Venda.Nova_Linha()
+                Dim Item = Venda.Controlador_Itens.Instanciar_Linha()
+                Item.Linha_Banco_Dados.Ordem = 11
+                Item.Linha_Banco_Dados.Ordem_Prod_Serv = 5
+                Item.Quantidade = 4D
+                Venda.Estoque_Det_De_Item(Item).Salva()
+            End Sub, Linhas)
+
+        Dim Marcada = Servidor.Comandos.FindIndex(Function(C) C.StartsWith("UPDATE [dbo].[View_Movimento_Pesquisa]"))
+        Assert.Contains("[Estoque_Efetivado] = @0", Servidor.Comandos(Marcada))
+        Assert.Equal(True, Servidor.Valores(Marcada)("@0"))
+    End Sub
+
 End Class

@@ -18,8 +18,9 @@ Public Class Estoque_Det
 
     ''' <summary>
     ''' Writes the item's stock effect with its lots and serial numbers marked as a movement's save marks them
-    ''' (Controlador_Itens.Marcar_Lotes_Series), and marks its movement's stock effected (Efetivado_Estoque); an item not
-    ''' yet written is written with its movement.
+    ''' (Controlador_Itens.Marcar_Lotes_Series), and marks its movement's stock effected (Efetivado_Estoque), on its search
+    ''' row too (View_Movimento_Pesquisa, which the searches and the cashier's list read); an item not yet written is written
+    ''' with its movement.
     ''' </summary>
     Public Sub Salva()
         Dim Linha_Item = _Item.Linha_Banco_Dados
@@ -37,6 +38,8 @@ Public Class Estoque_Det
             Dim Ordem_Movimento = Gravado.Ordem_Movimento
             Dim Movimento = Contexto.Set(Of Movimento)().FirstOrDefault(Function(M) M.Ordem = Ordem_Movimento)
             If Movimento IsNot Nothing Then Movimento.Efetivado_Estoque = True
+            Dim Pesquisa = Contexto.Set(Of View_Movimento_Pesquisa)().Find(Ordem_Movimento)
+            If Pesquisa IsNot Nothing Then Pesquisa.Estoque_Efetivado = True
             _Movimento.Controlador_Itens.Marcar_Lotes_Series(Contexto, {Gravado})
             Contexto.SaveChanges()
         End Using
