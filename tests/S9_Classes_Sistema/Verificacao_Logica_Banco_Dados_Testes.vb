@@ -31,4 +31,21 @@ Public Class Verificacao_Logica_Banco_Dados_Testes
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A sale unmarked on the screen of the sequences effected with no finance is unmarked on its search row too, so the
+    ''' searches show it and the cashier lists it to receive.
+    ''' </summary>
+    <Fact>
+    Public Sub Sequencia_Desmarcada_Desmarca_A_Linha_De_Pesquisa()
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {
+            {"Movimento", {New Movimento With {.Ordem = 5, .Sequencia = 15, .Efetivado_Financeiro = True}}},
+            {"View_Movimento_Pesquisa", {New View_Movimento_Pesquisa With {.Ordem = 5, .Ordem_Movimento = 5, .Sequencia = 15, .Financeiro_Efetivado = True}}}}
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub() Call New Classe_Exibir_Sequencias_Efetivadas_Sem_Financeiro({New Erros.Sequencias_Efetivadas_Sem_Financeiro With {.Ordem = 5, .Sequencia = 15}}).Desmarcar_Efetivado_Financeiro_Lista_Sequencias(), Linhas)
+
+        Dim Desmarcada = Servidor.Comandos.FindIndex(Function(C) C.StartsWith("UPDATE [dbo].[View_Movimento_Pesquisa]"))
+        Assert.Contains("[Financeiro_Efetivado] = @0", Servidor.Comandos(Desmarcada))
+        Assert.Equal(False, Servidor.Valores(Desmarcada)("@0"))
+    End Sub
+
 End Class

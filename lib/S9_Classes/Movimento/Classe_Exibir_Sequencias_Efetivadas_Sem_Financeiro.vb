@@ -16,13 +16,16 @@ Public Class Classe_Exibir_Sequencias_Efetivadas_Sem_Financeiro
         Lista = New ObservableCollection(Of Classe_Verificacao_Logica_Banco_Dados_Erros_Existentes.Sequencias_Efetivadas_Sem_Financeiro)(If(Itens, Enumerable.Empty(Of Classe_Verificacao_Logica_Banco_Dados_Erros_Existentes.Sequencias_Efetivadas_Sem_Financeiro)()))
     End Sub
 
-    ''' <summary>Takes the finance-effected mark off the movements of the list.</summary>
+    ''' <summary>Takes the finance-effected mark off the movements of the list and their search rows (View_Movimento_Pesquisa, which the searches and the cashier's list read).</summary>
     Public Sub Desmarcar_Efetivado_Financeiro_Lista_Sequencias()
         If Lista.Count = 0 Then Exit Sub
         Dim Ordens = Lista.Select(Function(S) S.Ordem).ToList()
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
             For Each Linha_Movimento In Contexto.Set(Of Movimento)().Where(Function(M) Ordens.Contains(M.Ordem)).ToList()
                 Linha_Movimento.Efetivado_Financeiro = False
+            Next
+            For Each Pesquisa In Contexto.Set(Of View_Movimento_Pesquisa)().Where(Function(P) Ordens.Contains(P.Ordem)).ToList()
+                Pesquisa.Financeiro_Efetivado = False
             Next
             Contexto.SaveChanges()
         End Using
