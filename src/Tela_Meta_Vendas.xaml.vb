@@ -62,6 +62,8 @@ Partial Public Class Tela_Meta_Vendas
     Public Sub Configura(Tela_Pai As Tela_Busca_Simples) Implements ITela_Edicao_Local.Configura
         _Tela_Busca = Tela_Pai
         _Controlador = _Tela_Busca.Controlador
+        ' The screen's boxes are bound to its controller (Controlador.Linha, Controlador.Periodo_Inicio ...).
+        DataContext = Me
 
         Filial.Focus()
 
