@@ -1,4 +1,5 @@
 Imports System.Text.RegularExpressions
+Imports S9_Classes
 Imports Xunit
 
 ''' <summary>
@@ -26,5 +27,74 @@ Public Class Campos_Ligados_Testes
             Assert.All(Campos, Sub(Campo) Assert.Contains("[" & Campo & "]", Colunas))
         Next
     End Sub
+
+    ''' <summary>
+    ''' The boxes, lists and grids whose value the screen's controller reads are bound, and every binding of the screen on its
+    ''' own DataContext (outside templates, columns and styles) names members of the controller the code-behind gives it
+    ''' (by ElementName on the root, through the root's path to it): the vale settlement, a holiday, the installments and
+    ''' payment cheques panels, the to-do, the NFS-e batch and the settings panels.
+    ''' </summary>
+    <Fact>
+    Public Sub Controles_Ligados_A_Membros_Do_Controlador()
+        Ligados("UC_Baixa_Vale_v2", GetType(Classe_Financeiro_Vale_Funcionario), "", "Descricao_Baixa")
+        Ligados("UC_Parametros_Filial_Feriados_Novo", GetType(Classe_Filial), "", "Data_Feriado", "TextBox_Descricao")
+        Ligados("UC_Rec_Parcelamento", GetType(Classe_Formas_Recebimento_Pagamento_v2), "Tela_Pai.Controlador.",
+                "Combobox_Tipo", "Conta_Prevista", "Conta_Busca", "Data_Inicial", "Quantidade_Parcelas", "Intervalo", "Tipo_Intervalo")
+        Ligados("UC_Pag_Cheques_v2", GetType(Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2), "",
+                "Valor", "Numero_Cheque", "Conta_Busca", "Data_Inicial", "Quantidade_Parcelas", "Intervalo", "Tipo_Intervalo")
+        Ligados("Tela_A_Fazer", GetType(Classe_A_Fazer), "", "Descricao")
+        Ligados("Tela_NFSe_Enviar_Varias", GetType(Classe_Movimento_NFSe), "", "TextBox_Cliente_Codigo", "Date_Data_Inicial", "Date_Data_Final", "DataGrid_NFe")
+        Ligados("UC_Movimento_Encomenda_Configuracoes", GetType(Classe_Movimento_Encomendas), "",
+                "Check_Verificar_Estoque", "Check_Observacao_Gerente", "Check_Verifica_Encomendas_Iguais")
+        Ligados("UC_Financeiro_Manutencao_Receber_Configuracao_Cheque_Cartao", GetType(Classe_Financeiro_Contas_Configuracoes_v2), "",
+                "Cheques_Quantidade_Maxima_Cheques", "Cheques_Quantidade_Maxima_Dias", "Cheques_Tipo_Intervalo", "Cheques_Prazo_Padrao",
+                "Parcelamento_Permite_Alterar_Intervalo_Padrao")
+        Ligados("UC_Saidas_Configuracoes_ProdServ_Descontos", GetType(Classe_Configuracoes_Tela_Saida), "", "Considerar_Limite_Desconto")
+    End Sub
+
+    Private Shared ReadOnly X As XNamespace = "http://schemas.microsoft.com/winfx/2006/xaml"
+
+    ''' <summary>Checks the screen Arquivo whose DataContext is a Tipo (Raiz: the root's path to it for bindings by ElementName).</summary>
+    Private Shared Sub Ligados(Arquivo As String, Tipo As Type, Raiz As String, ParamArray Controles As String())
+        Dim Tela = XElement.Parse(Fonte(Arquivo & ".xaml"))
+        Dim Nome As Func(Of XElement, String) = Function(E) If(CStr(E.Attribute(X + "Name")), CStr(E.Attribute("Name")))
+        For Each Controle In Controles
+            Assert.True(Tela.Descendants().Single(Function(E) Nome(E) = Controle).Attributes().Any(Function(A) A.Value.StartsWith("{Binding ")), Arquivo & ": " & Controle)
+        Next
+        For Each Valor In Elementos(Tela).SelectMany(Function(E) E.Attributes()).Select(Function(A) A.Value).Where(Function(V) V.StartsWith("{Binding "))
+            Dim Caminho = Regex.Match(Valor, "^\{Binding (?:Path=)?([\w.]+)[,}]").Groups(1).Value
+            Dim Elemento = Regex.Match(Valor, "ElementName=(\w+)").Groups(1).Value
+            If Valor.Contains("Source") OrElse (Elemento <> "" AndAlso (Elemento <> Nome(Tela) OrElse Raiz = "" OrElse Not Caminho.StartsWith(Raiz))) Then Continue For
+            Dim Atual = Tipo
+            For Each Parte In Caminho.Substring(If(Elemento = "", 0, Raiz.Length)).Split("."c).Where(Function(P) P <> "")
+                If Atual Is GetType(Object) Then Exit For
+                Atual = Tipo_Do_Membro(Atual, Parte)
+                Assert.True(Atual IsNot Nothing, Arquivo & ": não há " & Parte & " em " & Valor)
+            Next
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The type of the property Nome of Tipo or of a type it inherits (Nothing: none), each read on its own declaration (a generic
+    ''' one's definition, its parameters then given): a generic type made of the libraries' types is not read whole here.
+    ''' </summary>
+    Private Shared Function Tipo_Do_Membro(Tipo As Type, Nome As String) As Type
+        Dim Declarado = If(Tipo.IsConstructedGenericType, Tipo.GetGenericTypeDefinition(), Tipo)
+        Dim Membro = Declarado.GetProperty(Nome, Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.DeclaredOnly)
+        If Membro Is Nothing Then Return If(Tipo.BaseType Is Nothing, Nothing, Tipo_Do_Membro(Tipo.BaseType, Nome))
+        If Membro.PropertyType.IsGenericParameter Then Return Tipo.GetGenericArguments()(Membro.PropertyType.GenericParameterPosition)
+        Return If(Membro.PropertyType.ContainsGenericParameters, GetType(Object), Membro.PropertyType)
+    End Function
+
+    ''' <summary>The element and those under it on its DataContext: not in templates, columns, styles or resources, nor under an element given its own.</summary>
+    Private Shared Iterator Function Elementos(Elemento As XElement) As IEnumerable(Of XElement)
+        Yield Elemento
+        If Elemento.Parent IsNot Nothing AndAlso Elemento.Attribute("DataContext") IsNot Nothing Then Return
+        For Each Filho In Elemento.Elements().Where(Function(F) Not Regex.IsMatch(F.Name.LocalName, "(Template|Columns|Style|Resources|Triggers)$"))
+            For Each Neto In Elementos(Filho)
+                Yield Neto
+            Next
+        Next
+    End Function
 
 End Class

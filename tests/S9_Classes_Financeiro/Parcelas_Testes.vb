@@ -1,4 +1,5 @@
 Imports S9_Ambiente.Enumerador.Financeiro
+Imports S9_Classe_Dados
 Imports S9_Classes
 Imports S9_Excecao.Excecoes.Validacao
 Imports Xunit
@@ -23,6 +24,24 @@ Public Class Parcelas_Testes
         Assert.Equal({New Date(2026, 1, 31), New Date(2026, 2, 28), New Date(2026, 3, 31)}, Cheques.Lista_Formas_Contas.Select(Function(C) C.Data_Vencimento.Value).ToArray())
         Assert.Equal({"000098", "000099", "000100"}, Cheques.Lista_Formas_Contas.Select(Function(C) C.Cheque_Numero).ToArray())
         Assert.Equal(0D, Cheques.Valor)
+    End Sub
+
+    ''' <summary>The cheques of a payment are drawn on the bank account chosen (the payment's cheques panel has no bank box).</summary>
+    <Fact>
+    Public Sub Cheques_Pagos_Saem_Da_Conta_Bancaria_Escolhida()
+        Dim Cheques As Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2 = Nothing
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Cheques = New Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2(Pagar_Receber.Pagar) With {
+                    .Valor = 200D, .Quantidade_Parcelas = 2, .Data_Inicial = New Date(2026, 7, 10), .Codigo_Cheque = "000101"}
+                Assert.Equal("Conta", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Cheques.Adicionar_Cheque()).Nome_Campo)
+                Cheques.Detalhe_Conta_Bancaria.Valor_Chave = "001"
+                Cheques.Adicionar_Cheque()
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Contas_Bancarias", {New Contas_Bancarias With {.Ordem = 4, .Codigo = "001", .Ordem_Banco = 7, .Agencia = "1234", .Numero_Conta = "5678"}}}})
+
+        Assert.Equal({"000101", "000102"}, Cheques.Lista_Formas_Contas.Select(Function(C) C.Cheque_Numero).ToArray())
+        Assert.Equal({New Date(2026, 7, 10), New Date(2026, 8, 9)}, Cheques.Lista_Formas_Contas.Select(Function(C) C.Data_Vencimento.Value).ToArray())
+        Assert.All(Cheques.Lista_Formas_Contas, Sub(C) Assert.Equal({"7", "1234", "5678", "4"}, {CStr(C.Ordem_Banco), C.Agencia, C.Conta, CStr(C.Ordem_Conta_Bancaria)}))
     End Sub
 
     <Fact>

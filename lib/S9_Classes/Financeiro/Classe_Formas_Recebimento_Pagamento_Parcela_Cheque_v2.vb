@@ -46,7 +46,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2
 
     ''' <summary>
     ''' Adds the cheques typed: Valor divided into Quantidade_Parcelas cheques (one only when parcelling is not
-    ''' allowed), numbered from Codigo_Cheque on. Raises Campo_Obrigatorio_Branco for a missing value, bank or
+    ''' allowed), numbered from Codigo_Cheque on (a cheque paid on the bank account chosen). Raises Campo_Obrigatorio_Branco for a missing value, account, bank or
     ''' number, Valor_Fora_Limites past the most cheques or days allowed (the settings', else Cheques_Quantidade_Maxima), Campo_Incorreto for a cheque not dated after
     ''' today when only pre-dated ones are accepted.
     ''' </summary>
@@ -54,6 +54,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2
         If Not Permite_Cheque_Parcelamento OrElse Permite_Apenas_Um_Cheque_Por_Vez OrElse Permite_Apenas_Cheques_A_Vista Then Quantidade_Parcelas = 1
         Validar_Parcelas(If(Configuracoes Is Nothing, Cheques_Quantidade_Maxima, Configuracoes.Cheques_Quantidade_Maxima),
                          If(Configuracoes Is Nothing, 0, Configuracoes.Cheques_Maxima_Dias))
+        If Tipo_RecPag = Pagar_Receber.Pagar Then Tomar_Conta_Bancaria()
         If Detalhe_Banco.Valor_Salvar Is Nothing OrElse Val(Detalhe_Banco.Valor_Salvar) = 0 Then Throw New Campo_Obrigatorio_Branco("Banco")
         If String.IsNullOrWhiteSpace(Codigo_Cheque) Then Throw New Campo_Obrigatorio_Branco("Número do Cheque")
         If Cheques_Aceitar_Apenas_Pre_Datados AndAlso If(Data_Inicial, Date.Today).Date <= Date.Today Then
@@ -78,6 +79,18 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2
         Completar_Cheques(Dividir_Pelo_Plano(Plano_Tabela(Ordem_Tabela_Preco), Tipo_Conta))
     End Sub
 
+    ''' <summary>
+    ''' A cheque paid is the company's own, drawn on the bank account chosen (Detalhe_Conta_Bancaria): it takes that
+    ''' account's bank, branch and number. Raises Campo_Obrigatorio_Branco (field Conta) when no account is chosen.
+    ''' </summary>
+    Private Sub Tomar_Conta_Bancaria()
+        Dim Conta = Detalhe_Conta_Bancaria.Linha_Detalhe
+        If Conta Is Nothing Then Throw New Campo_Obrigatorio_Branco("Conta")
+        Detalhe_Banco.Valor_Salvar = Conta.Ordem_Banco
+        Agencia_Cheque = Conta.Agencia
+        Conta_Cheque = Conta.Numero_Conta
+    End Sub
+
     ''' <summary>Gives the cheques added the bank, branch, account and customer typed, numbered from Codigo_Cheque on.</summary>
     Private Sub Completar_Cheques(Cheques As IEnumerable(Of Financeiro_Formas_Recebimento_Pagamento_Contas_v2))
         Dim Numero As Long = CLng(Val(Codigo_Cheque))
@@ -88,6 +101,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2
             Cheque.Conta = Conta_Cheque
             Cheque.Cheque_Numero = (Numero + Cheque.Numero_Parcela - 1).ToString().PadLeft(Digitos, "0"c)
             Cheque.Ordem_Cli_For = CInt(Val(If(Detalhe_Cliente.Valor_Salvar, 0)))
+            Cheque.Ordem_Conta_Bancaria = CInt(Val(If(Detalhe_Conta_Bancaria.Valor_Salvar, 0)))
             If Cheque.Numero_Parcela = 1 Then Cheque.Cheque_Chave_Unica = _Chave_Lida
         Next
         _Chave_Lida = Nothing
