@@ -50,6 +50,14 @@ Public Class Campos_Ligados_Testes
                 "Cheques_Quantidade_Maxima_Cheques", "Cheques_Quantidade_Maxima_Dias", "Cheques_Tipo_Intervalo", "Cheques_Prazo_Padrao",
                 "Parcelamento_Permite_Alterar_Intervalo_Padrao")
         Ligados("UC_Saidas_Configuracoes_ProdServ_Descontos", GetType(Classe_Configuracoes_Tela_Saida), "", "Considerar_Limite_Desconto")
+        Ligados("Tela_Configuracao_Layout_Email", GetType(Classe_Configuracoes_Email_Layout), "", "Texto_Cabecalho1", "Texto_Cabecalho2", "Texto_Rodape")
+        Ligados("UC_Configuracao_Layout_Novo", GetType(Classe_Configuracoes_Email_Layout), "", "Nome", "Exibir_Edicao_Layout", "Configuracao_Padrao")
+        Ligados("Tela_Agenda", GetType(Classe_Agenda), "", "UF")
+        Ligados("Tela_Rel_Encomendas", GetType(Classe_Encomendas_Relatorio), "", "cboLayout")
+        Ligados("UC_Movimento_Documentos_Fiscais_Referenciadas", GetType(Classe_Movimento), "", "Combo_Tipo_Documento", "Combo_Modelo", "Num_ECF", "Fornecedor_Codigo")
+        Ligados("UC_ProdServ_Estoque_Inicial", GetType(Classe_ProdServ), "", "Estoque", "Lote", "Serie", "Data_Fabricacao", "Data_Validade")
+        Ligados("UC_Contagem_Teclado", GetType(Classe_Contagem_Estoque), "", "Qtde", "Lote", "Serie", "Data_Validade", "Data_Fabricacao")
+        Ligados("UC_Configura_Preco_Plano_Pagamento", GetType(Classe_Tabelas_Preco), "", "Parcela", "Tipo_Intervalo", "Qtde", "Perc_Total")
     End Sub
 
     Private Shared ReadOnly X As XNamespace = "http://schemas.microsoft.com/winfx/2006/xaml"
@@ -90,7 +98,7 @@ Public Class Campos_Ligados_Testes
     Private Shared Iterator Function Elementos(Elemento As XElement) As IEnumerable(Of XElement)
         Yield Elemento
         If Elemento.Parent IsNot Nothing AndAlso Elemento.Attribute("DataContext") IsNot Nothing Then Return
-        For Each Filho In Elemento.Elements().Where(Function(F) Not Regex.IsMatch(F.Name.LocalName, "(Template|Columns|Style|Resources|Triggers)$"))
+        For Each Filho In Elemento.Elements().Where(Function(F) Not Regex.IsMatch(F.Name.LocalName, "(Template|Columns?|Style|Resources|Triggers)$"))
             For Each Neto In Elementos(Filho)
                 Yield Neto
             Next

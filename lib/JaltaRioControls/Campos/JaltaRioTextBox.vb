@@ -240,11 +240,17 @@ Public Class JaltaRioTextBox
         If _Proximo_Codigo IsNot Nothing Then AddHandler _Proximo_Codigo.Click, AddressOf Proximo_Codigo_Click
     End Sub
 
-    ''' <summary>A field whose Value is bound shows and edits that value (Propriedade_Value is bound to Value).</summary>
+    ''' <summary>
+    ''' A field whose Value is bound shows and edits that value (Propriedade_Value is bound to Value); one whose Texto is bound
+    ''' shows and edits that text.
+    ''' </summary>
     Protected Overrides Sub OnInitialized(e As EventArgs)
         MyBase.OnInitialized(e)
         If BindingOperations.IsDataBound(Me, ValueProperty) AndAlso Not BindingOperations.IsDataBound(Me, Propriedade_Value) Then
             SetBinding(Propriedade_Value, New Binding("Value") With {.Source = Me, .Mode = BindingMode.TwoWay, .UpdateSourceTrigger = UpdateSourceTrigger.PropertyChanged})
+        End If
+        If BindingOperations.IsDataBound(Me, TextoProperty) AndAlso Not BindingOperations.IsDataBound(Me, TextProperty) Then
+            SetBinding(TextProperty, New Binding("Texto") With {.Source = Me, .Mode = BindingMode.TwoWay})
         End If
     End Sub
 

@@ -56,7 +56,16 @@ Public Class Classe_Contagem_Estoque_Produtos
         End Set
     End Property
 
-    Public Property Lote As String = ""
+    Private _Lote As String = ""
+    ''' <summary>The lot the next count adds to (the keyboard panel shows it, the lot search fills it).</summary>
+    Public Property Lote As String
+        Get
+            Return _Lote
+        End Get
+        Set(value As String)
+            SetProperty(_Lote, value)
+        End Set
+    End Property
     Private _Serie As String = ""
     ''' <summary>The serial number the next count adds (the serial panel shows and edits it).</summary>
     Public Property Serie As String
@@ -68,8 +77,23 @@ Public Class Classe_Contagem_Estoque_Produtos
             Envia_Propriedade_Alterada("Serie")
         End Set
     End Property
+    Private _Data_Fabricacao As Date?, _Data_Validade As Date?
     Public Property Data_Fabricacao As Date?
+        Get
+            Return _Data_Fabricacao
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data_Fabricacao, value)
+        End Set
+    End Property
     Public Property Data_Validade As Date?
+        Get
+            Return _Data_Validade
+        End Get
+        Set(value As Date?)
+            SetProperty(_Data_Validade, value)
+        End Set
+    End Property
 
     ''' <summary>The grid item (colour and size) chosen for a grid product.</summary>
     Public Property Prod_Serv_Grade As View_Prod_Serv_Grade
