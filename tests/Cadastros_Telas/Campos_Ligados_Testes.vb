@@ -58,6 +58,8 @@ Public Class Campos_Ligados_Testes
         Ligados("UC_ProdServ_Estoque_Inicial", GetType(Classe_ProdServ), "", "Estoque", "Lote", "Serie", "Data_Fabricacao", "Data_Validade")
         Ligados("UC_Contagem_Teclado", GetType(Classe_Contagem_Estoque), "", "Qtde", "Lote", "Serie", "Data_Validade", "Data_Fabricacao")
         Ligados("UC_Configura_Preco_Plano_Pagamento", GetType(Classe_Tabelas_Preco), "", "Parcela", "Tipo_Intervalo", "Qtde", "Perc_Total")
+        Ligados("UC_Adicionar_Detalhe_Exportacao", GetType(Movimento_Item), "", "Text_Drawback", "Text_Numero_RE", "Text_Chave_da_NFe", "Text_Quantidade")
+        Ligados("UC_Funcionarios_Cadastrais", GetType(Classe_Funcionarios), "", "Estado")
     End Sub
 
     Private Shared ReadOnly X As XNamespace = "http://schemas.microsoft.com/winfx/2006/xaml"
