@@ -32,7 +32,8 @@ Public Class Campos_Ligados_Testes
     ''' The boxes, lists and grids whose value the screen's controller reads are bound, and every binding of the screen on its
     ''' own DataContext (outside templates, columns and styles) names members of the controller the code-behind gives it
     ''' (by ElementName on the root, through the root's path to it): the vale settlement, a holiday, the installments and
-    ''' payment cheques panels, the to-do, the NFS-e batch and the settings panels.
+    ''' payment cheques panels, the to-do, the NFS-e batch, the settings panels, the e-mail layouts, the referenced documents,
+    ''' the initial stock, the stock count, the price table's payment plan, the export details and others.
     ''' </summary>
     <Fact>
     Public Sub Controles_Ligados_A_Membros_Do_Controlador()
