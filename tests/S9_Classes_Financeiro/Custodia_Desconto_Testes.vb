@@ -15,7 +15,7 @@ Public Class Custodia_Desconto_Testes
         Controlador.Detalhe_Cli_For.Valor_Salvar = 8
         Controlador.Detalhe_Conta_Bancaria.Desabilita_Buscas = True
         Controlador.Detalhe_Conta_Bancaria.Valor_Salvar = 2
-        Assert.Equal("Plano de Contas", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Controlador.Validar_Dados()).Nome_Campo)
+        Assert.Equal("Plano 3", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Controlador.Validar_Dados()).Nome_Campo)
 
         Controlador.Detalhe_Plano_Contas3_Conta_Pagar.Desabilita_Buscas = True
         Controlador.Detalhe_Plano_Contas3_Conta_Pagar.Valor_Salvar = 31

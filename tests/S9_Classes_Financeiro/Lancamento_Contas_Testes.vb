@@ -65,4 +65,28 @@ Public Class Lancamento_Contas_Testes
         Assert.Equal(Contas.Count, Busca.Aplicar(Contas.AsQueryable()).Count())
     End Sub
 
+    ''' <summary>
+    ''' The entry's Total follows the value, discount and interest typed, and the account is written with it; a blank
+    ''' plan is refused under the name the screen marks (Plano 3).
+    ''' </summary>
+    <Fact>
+    Public Sub Valor_Digitado_Da_O_Total_Gravado_E_Plano_Em_Branco_Marca_O_Plano_3()
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Controlador As New Classe_Financeiro_Contas_Lancamento_v2(Pagar_Receber.Pagar, Tela_De_Origem.Contas_A_Pagar)
+                Controlador.Nova_Linha()
+                Controlador.Detalhe_Cli_For.Desabilita_Buscas = True
+                Controlador.Detalhe_Cli_For.Valor_Salvar = 5
+                Controlador.Linha.Data_Vencimento = Date.Today
+                Controlador.Linha.Valor_Base = 250D
+                Controlador.Linha.Valor_Desconto = 10D
+                Controlador.Linha.Valor_Juros = 4D
+                Assert.Equal("Plano 3", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Controlador.Gravar_Linha()).Nome_Campo)
+                Controlador.Detalhe_Plano_Contas3.Desabilita_Buscas = True
+                Controlador.Detalhe_Plano_Contas3.Valor_Salvar = 200
+                Controlador.Gravar_Linha()
+            End Sub)
+        Assert.Equal(244D, Servidor.Inserida("Financeiro_Contas")("Valor_Total"))
+    End Sub
+
 End Class

@@ -69,6 +69,20 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
         Linha = Linha
     End Sub
 
+    Private WithEvents _Conta_Digitada As Financeiro_Contas
+
+    Private Sub Linha_Trocada(sender As Object, e As ComponentModel.PropertyChangedEventArgs) Handles MyBase.PropertyChanged
+        If e.PropertyName = "Linha" Then _Conta_Digitada = Linha
+    End Sub
+
+    ''' <summary>The total of the account typed (Valor_Total, the entry's Total) follows its value, discount, interest, fine and protest fee.</summary>
+    Private Sub Valor_Digitado(sender As Object, e As ComponentModel.PropertyChangedEventArgs) Handles _Conta_Digitada.PropertyChanged
+        If Not {"Valor_Base", "Valor_Desconto", "Valor_Juros", "Valor_Multa", "Valor_Protesto"}.Contains(e.PropertyName) Then Exit Sub
+        With _Conta_Digitada
+            .Valor_Total = .Valor_Base - .Valor_Desconto + .Valor_Juros + .Valor_Multa + .Valor_Protesto
+        End With
+    End Sub
+
     Private Sub Preencher_Nova(Conta As Financeiro_Contas)
         Conta.Pagar_Receber = Codigo_Pagar_Receber
         Conta.Situacao = Codigo(Situacao_Conta.Em_Aberto)
@@ -106,7 +120,7 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
         If Detalhe_Cli_For.Valor_Salvar Is Nothing OrElse Val(Detalhe_Cli_For.Valor_Salvar) = 0 Then
             Throw New Campo_Obrigatorio_Branco(If(Tipo_RecPag = Pagar_Receber.Pagar, "Fornecedor", "Cliente"))
         End If
-        If Detalhe_Plano_Contas3.Valor_Salvar Is Nothing OrElse Val(Detalhe_Plano_Contas3.Valor_Salvar) = 0 Then Throw New Campo_Obrigatorio_Branco("Plano de Contas")
+        If Detalhe_Plano_Contas3.Valor_Salvar Is Nothing OrElse Val(Detalhe_Plano_Contas3.Valor_Salvar) = 0 Then Throw New Campo_Obrigatorio_Branco("Plano 3")
         If Linha.Valor_Total <= 0 Then Throw New Campo_Obrigatorio_Branco("Valor")
         If Not Linha.Data_Vencimento.HasValue Then Throw New Campo_Obrigatorio_Branco("Vencimento")
         If Linha.Data_Emissao.HasValue AndAlso Linha.Data_Vencimento.Value.Date < Linha.Data_Emissao.Value.Date Then

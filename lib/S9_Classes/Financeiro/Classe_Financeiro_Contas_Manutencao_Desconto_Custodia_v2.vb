@@ -51,7 +51,7 @@ Public Class Classe_Financeiro_Contas_Manutencao_Desconto_Custodia_v2
         If Valor_Taxa_Reais < 0 OrElse (Valor_Total > 0 AndAlso Valor_Taxa_Reais > Valor_Total) Then
             Throw New Campo_Incorreto("Taxa", "As tarifas devem estar entre zero e o valor das contas.")
         End If
-        If Valor_Taxa_Reais > 0 AndAlso Ordem(Detalhe_Plano_Contas3_Conta_Pagar) = 0 Then Throw New Campo_Obrigatorio_Branco("Plano de Contas")
+        If Valor_Taxa_Reais > 0 AndAlso Ordem(Detalhe_Plano_Contas3_Conta_Pagar) = 0 Then Throw New Campo_Obrigatorio_Branco("Plano 3")
     End Sub
 
     ''' <summary>
