@@ -48,7 +48,7 @@ Public Class Tela_Minha_Lista_Baixa_Descontados
                    "Baixa de Faturas e Cheques Descontados",
                    "Baixar",
                    "Minha_Lista_Manutencao_Grid",
-                   Function(C) C.Valor_Total_Cobrado,
+                   Function(C) C.Valor_Total,
                    Function(C) C.Ordem,
                    Nothing,
                    Nothing,

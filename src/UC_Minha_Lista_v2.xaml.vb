@@ -20,7 +20,7 @@ Partial Public Class Tela_Financeiro_Minha_Lista_Junta_Lote
 
 #Region "New"
     ''' <summary>
-    ''' The amount summed per account is Valor_Total_Cobrado. The gross sum adds Valor_Taxa, so an
+    ''' The amount summed per account is Valor_Total. The gross sum adds Valor_Taxa, so an
     ''' account of 100.00 with a 3.50 fee counts 103.50 in the gross total.
     ''' </summary>
     Sub New(Controlador_Externo As Classe_Financeiro_Contas_Manutencao_Cartao_Lote_v2)
@@ -31,10 +31,10 @@ Partial Public Class Tela_Financeiro_Minha_Lista_Junta_Lote
             "Cartões - Junta em Lote",
             "Aplicar lote",
             "Minha_Lista_Junta_Lote_Grid",
-            Function(F) F.Valor_Total_Cobrado,
+            Function(F) F.Valor_Total,
             UserControl_Pequeno_Sobre_Botoes:=New UC_Pequeno_Juta_Lote,
             Titulo_Cancelar:="Cancelar",
-            Funcao_Valor_Bruto_Somatoria:=Function(F) F.Valor_Total_Cobrado + F.Valor_Taxa)
+            Funcao_Valor_Bruto_Somatoria:=Function(F) F.Valor_Total + F.Valor_Taxa)
 
         Mostrar_Minha_Lista = True
         ' Turns on the gross column fed by Funcao_Valor_Bruto_Somatoria.
