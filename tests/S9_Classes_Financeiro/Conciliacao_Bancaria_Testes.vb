@@ -26,4 +26,15 @@ Public Class Conciliacao_Bancaria_Testes
         Assert.Equal("TARIFA", Juntos(1).Descricao)
     End Sub
 
+    ''' <summary>A second statement's line pairs with the entry still open, not with the one the first statement reconciled.</summary>
+    <Fact>
+    Public Sub Segundo_Extrato_Casa_Com_O_Lancamento_Ainda_Nao_Conciliado()
+        Dim Conciliado As New Nexx_Lanca_Bancario_Tela With {.Ordem = 1, .Valor_Lancamento = 100D, .Consolidado = True, .Lancado = True}
+        Dim Aberto As New Nexx_Lanca_Bancario_Tela With {.Ordem = 2, .Valor_Lancamento = 100D, .Lancado = True}
+        Dim Juntos = Classe_Nexxera.Casar({Conciliado, Aberto}, {New Nexx_Lanc_Bancario With {.Data_Lancamento = #12/20/2026#, .Valor = 100D}})
+
+        Assert.True(Aberto.Consolidado)
+        Assert.Equal({1, 2}, Juntos.Select(Function(L) L.Ordem))
+    End Sub
+
 End Class
