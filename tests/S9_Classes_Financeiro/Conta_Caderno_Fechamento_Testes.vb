@@ -63,4 +63,32 @@ Public Class Conta_Caderno_Fechamento_Testes
         Assert.Equal(New Date(2026, 2, 10), Fechamento.Vencimento.Value)
     End Sub
 
+    ''' <summary>
+    ''' Two customers chosen in a row in the screen's search (key, code and name set with the lookups off) are each
+    ''' offered their own closing day's due date: C1 (day 31) the month's last day, C2 (day 10) the 10th.
+    ''' </summary>
+    <Fact>
+    Public Sub Clientes_Escolhidos_Na_Busca_Tem_Cada_Um_O_Seu_Vencimento()
+        Dim Cadastro As New List(Of Cli_For)
+        Dim Vencimentos As New List(Of Date)
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Fechamento As New Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2 With {.Data_Compras_Ate = New Date(2027, 1, 31)}
+                For Each Cliente In {New Cli_For With {.Ordem = 1, .Codigo = "1", .Nome = "C1", .Conta_Fecha_Dia = 31},
+                                     New Cli_For With {.Ordem = 2, .Codigo = "2", .Nome = "C2", .Conta_Fecha_Dia = 10}}
+                    Cadastro.Clear()
+                    Cadastro.Add(Cliente)
+                    With Fechamento.Filtro.Detalhe_Cli_For
+                        .Desabilita_Buscas = True
+                        .Valor_Salvar = Cliente.Ordem
+                        .Valor_Chave = Cliente.Codigo
+                        .Valor_Detalhe = Cliente.Nome
+                        .Desabilita_Buscas = False
+                    End With
+                    Vencimentos.Add(Fechamento.Vencimento.GetValueOrDefault())
+                Next
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Cli_For", Cadastro}})
+        Assert.Equal({New Date(2027, 2, 28), New Date(2027, 2, 10)}, Vencimentos)
+    End Sub
+
 End Class

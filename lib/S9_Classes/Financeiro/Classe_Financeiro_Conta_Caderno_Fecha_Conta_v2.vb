@@ -87,11 +87,12 @@ Public Class Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2
 
     ''' <summary>
     ''' The due date the closing day gives, which the screen offers as the receivables' (Vencimento): the customer's own
-    ''' day (Cli_For.Conta_Fecha_Dia) when one is chosen, else the day typed, in the month after the period's end; nothing
-    ''' changes without a day or an end.
+    ''' day (Cli_For.Conta_Fecha_Dia, read again when the search's choice left only his key) when one is chosen, else the
+    ''' day typed, in the month after the period's end; nothing changes without a day or an end.
     ''' </summary>
     Private Sub Oferecer_Vencimento()
         Dim Cliente = Filtro.Detalhe_Cli_For.Linha_Detalhe
+        If Cliente_ID.HasValue AndAlso (Cliente Is Nothing OrElse Cliente.Ordem <> Cliente_ID.Value) Then Cliente = Filtro.Detalhe_Cli_For.Buscar("Ordem", Cliente_ID.Value)
         Dim Dia = If(Cliente_ID.HasValue, If(Cliente Is Nothing OrElse Cliente.Conta_Fecha_Dia <= 0, Nothing, CType(Cliente.Conta_Fecha_Dia, Integer?)), Dia_Fechamento_Conta)
         If Dia.HasValue AndAlso Data_Compras_Ate.HasValue Then Vencimento = Vencimento_Do_Dia(Data_Compras_Ate.Value, Dia.Value)
     End Sub
