@@ -343,12 +343,12 @@ Partial Public Class Tela_Financeiro_Minha_Lista_Manutencao
 
 #Region "Relatorios"
 
-    ''' <summary>The report of the cheques in custody due in the period of the accounts given.</summary>
+    ''' <summary>The report of the cheques in custody of the accounts given.</summary>
     Protected Sub Abrir_Relatorio_Cheques_Custodiados(Lista_Relatorio As ObservableCollection(Of IFinanceiro_Contas))
         Abrir_Relatorio_Parcelas(New Classe_Parcelas_Cheques_Descontados_Relatorio(True), Lista_Relatorio)
     End Sub
 
-    ''' <summary>The report of the cheques and instalments discounted due in the period of the accounts given.</summary>
+    ''' <summary>The report of the cheques and instalments discounted of the accounts given.</summary>
     Protected Sub Abrir_Relatorio_Parcelas_Cheques_Descontados(Lista_Relatorio As ObservableCollection(Of IFinanceiro_Contas))
         Abrir_Relatorio_Parcelas(New Classe_Parcelas_Cheques_Descontados_Relatorio(False), Lista_Relatorio)
     End Sub
@@ -361,7 +361,7 @@ Partial Public Class Tela_Financeiro_Minha_Lista_Manutencao
             Relatorio.Data_De = 1
             Relatorio.Data_Inicial = Vencimentos.Min()
             Relatorio.Data_Final = Vencimentos.Max()
-            Relatorio.Pesquisar_Parcelas_Cheques()
+            Relatorio.Pesquisar_Parcelas_Cheques(Lista_Relatorio.Select(Function(C) C.Ordem))
             Relatorio.Abrir_Relatorio()
         Catch ex As Exception
             Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", ex.Message)

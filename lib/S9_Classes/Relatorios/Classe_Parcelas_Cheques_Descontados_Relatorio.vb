@@ -50,8 +50,11 @@ Public Class Classe_Parcelas_Cheques_Descontados_Relatorio
         Return New List(Of String) From {Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Aberto_Descontado), Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.DESCONTADO)}
     End Function
 
-    ''' <summary>Validates the period and the branch and reads the lines; Pesquisa_Concluida tells the end (or the error of the reading).</summary>
-    Public Sub Pesquisar_Parcelas_Cheques()
+    ''' <summary>
+    ''' Validates the period and the branch and reads the lines (with Contas, only those of the accounts of these keys: a
+    ''' batch's bordereau); Pesquisa_Concluida tells the end (or the error of the reading).
+    ''' </summary>
+    Public Sub Pesquisar_Parcelas_Cheques(Optional Contas As IEnumerable(Of Integer) = Nothing)
         Validar_Periodo()
         If Chave_Filtro(Detalhe_Filial) = 0 Then Throw New Campo_Obrigatorio_Branco("Filial", "O campo 'Filial' deve ser preenchido.")
         Dim Erro As Exception = Nothing
@@ -61,13 +64,14 @@ Public Class Classe_Parcelas_Cheques_Descontados_Relatorio
             Dim Filial = Chave_Filtro(Detalhe_Filial), Cliente = Chave_Filtro(Detalhe_Cliente), Fornecedor = Chave_Filtro(Detalhe_Fornecedor)
             Dim Inicio = Data_Inicial.Value.Date, Ate = Data_Final.Value.Date.AddDays(1)
             Dim Por_Vencimento = Data_De = 1, Canceladas = Mostrar_Canceladas
+            Dim Todas = Contas Is Nothing, Enviadas = If(Contas, Enumerable.Empty(Of Integer)()).ToList()
             Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
                 Dim Consulta = From C In Contexto.Set(Of Financeiro_Contas)().AsNoTracking()
                                Join P In Contexto.Set(Of Cli_For)() On C.Ordem_Cli_For Equals P.Ordem
                                Join F In Contexto.Set(Of Cli_For)() On C.Ordem_Fornecedor_Custodia_Desconto Equals F.Ordem
                                Where Lidas.Contains(C.Situacao) AndAlso C.Pagar_Receber = Pagar_Receber_Codigo AndAlso C.Ordem_Filial = Filial AndAlso
                                      (Cliente = 0 OrElse C.Ordem_Cli_For = Cliente) AndAlso (Fornecedor = 0 OrElse C.Ordem_Fornecedor_Custodia_Desconto = Fornecedor) AndAlso
-                                     (Canceladas OrElse Not C.Data_Cancelamento.HasValue) AndAlso
+                                     (Canceladas OrElse Not C.Data_Cancelamento.HasValue) AndAlso (Todas OrElse Enviadas.Contains(C.Ordem)) AndAlso
                                      If(Por_Vencimento, C.Data_Vencimento >= Inicio AndAlso C.Data_Vencimento < Ate, C.Data_Emissao >= Inicio AndAlso C.Data_Emissao < Ate)
                                Select New Linha_Parcela_Descontada With {.Numero = C.Cheque_Numero, .Cliente = P.Nome, .Fornecedor = F.Nome,
                                                                          .Data_Emissao = C.Data_Emissao, .Data_Vencimento = C.Data_Vencimento,
