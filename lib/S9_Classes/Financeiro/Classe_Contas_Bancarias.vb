@@ -20,6 +20,9 @@ Public Class Classe_Contas_Bancarias
     Public ReadOnly Property Detalhe_Plano3_Cnab As New Detalhes_Sub_Tabela(Of Plano_Contas3, Contas_Bancarias)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
     Public ReadOnly Property Controlador_Funcionarios_Contas_Bancarias As New Classe_Contas_Bancarias_Funcionarios
 
+    ''' <summary>The slip layouts the boleto tab offers for Layout_Boleto: those of the banks whose slips are made.</summary>
+    Public ReadOnly Property Layouts_Boleto As String() = [Enum].GetNames(GetType(JaltaRio_Boletos.Bancos))
+
     ''' <summary>The buttons of the employees list that act on its rows (remove) have rows to act on.</summary>
     Public ReadOnly Property Habilita_Botoes_Lista_Funcionarios As Boolean
         Get
