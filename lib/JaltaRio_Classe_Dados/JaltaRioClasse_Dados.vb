@@ -199,7 +199,7 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
     End Sub
 
     ''' <summary>
-    ''' Reads the first row that meets the condition into Linha. Incluir names the related rows
+    ''' Reads the first row that meets the condition into Linha, as stored. Incluir names the related rows
     ''' read with it; Novo_Contexto reads it in a fresh context, dropping unsaved changes.
     ''' Returns False, with no current row, when none is found.
     ''' </summary>
@@ -216,7 +216,10 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
                 Next
             End If
 
+            Dim Guardadas = Linhas_Guardadas(_Contexto_Linha)
             Dim Encontrada = Consulta.Where(Condicao).FirstOrDefault()
+            ' A row the context already kept unchanged (written since by another screen) is read again, as stored.
+            If Encontrada IsNot Nothing AndAlso Guardadas.Contains(Encontrada) Then DirectCast(Contexto_Linha, IObjectContextAdapter).ObjectContext.Refresh(RefreshMode.StoreWins, Encontrada)
             Linha_Nova = False
             Linha = Encontrada
             Situacao_Linha = If(Encontrada Is Nothing, Situacao_Linha.Sem_Linha, Situacao_Linha.Consultada)
@@ -417,7 +420,7 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
                 Leitura = Paginar(Leitura, (Pagina - 1) * _Qtde_Por_Pagina, _Qtde_Por_Pagina + 1)
             End If
 
-            Dim Guardadas = If(Sem_Rastreamento, New HashSet(Of Object), Linhas_Guardadas())
+            Dim Guardadas = If(Sem_Rastreamento, New HashSet(Of Object), Linhas_Guardadas(_Contexto_Lista))
             Dim Linhas As New List(Of Object)
             For Each Item In Leitura
                 Linhas.Add(Item)
@@ -558,10 +561,10 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
         Return DirectCast(Activator.CreateInstance(GetType(ObservableCollection(Of )).MakeGenericType(Tipo)), IList)
     End Function
 
-    ''' <summary>The rows the list's context keeps unchanged (none before its first search).</summary>
-    Private Function Linhas_Guardadas() As HashSet(Of Object)
-        If _Contexto_Lista Is Nothing Then Return New HashSet(Of Object)
-        Return New HashSet(Of Object)(DirectCast(_Contexto_Lista, IObjectContextAdapter).ObjectContext.ObjectStateManager.
+    ''' <summary>The rows the context (the list's or the row's) keeps unchanged (none before its first read).</summary>
+    Private Shared Function Linhas_Guardadas(Contexto_Lido As DbContext) As HashSet(Of Object)
+        If Contexto_Lido Is Nothing Then Return New HashSet(Of Object)
+        Return New HashSet(Of Object)(DirectCast(Contexto_Lido, IObjectContextAdapter).ObjectContext.ObjectStateManager.
             GetObjectStateEntries(EntityState.Unchanged).Where(Function(E) Not E.IsRelationship).Select(Function(E) E.Entity))
     End Function
 

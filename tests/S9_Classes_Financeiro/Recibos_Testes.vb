@@ -70,4 +70,22 @@ Public Class Recibos_Testes
         Assert.Equal({3}, Filtro.Aplicar(Lista).Select(Function(R) R.Ordem).ToArray())
     End Sub
 
+    ''' <summary>A receipt opened again on the kept screen (as the reprint opens it) is the one stored, changed elsewhere since.</summary>
+    <Fact>
+    Public Sub Recibo_Reaberto_Mostra_O_Que_Foi_Gravado_Desde_Entao()
+        Dim Gravado As New Recibos With {.Ordem = 1}
+        Dim Lidos As New List(Of String)
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Recibo As New Classe_Financeiro_Recibos(Tela_De_Origem.Contas_A_Receber, False)
+                For Each Valor In {150D, 199D}
+                    Gravado.Valor = Valor
+                    Gravado.Descricao = "Editado " & Valor.ToString("0")
+                    Assert.True(Recibo.Acha1(1, False))
+                    Lidos.Add(Recibo.Linha.Valor.ToString("0") & " " & Recibo.Linha.Linha_Obs_1)
+                Next
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Recibos", {Gravado}}})
+        Assert.Equal({"150 Editado 150", "199 Editado 199"}, Lidos)
+    End Sub
+
 End Class
