@@ -46,6 +46,17 @@ Public Class Campos_Obrigatorios_Testes
     End Sub
 
     <Fact>
+    Public Sub Contato_Sem_Nome_E_Recusado_Pelo_Nome_Sem_Gravar()
+        Dim Sql = Consultas_Traduzidas_Testes.Comandos(Sub()
+                                                           Dim Contatos As New Classe_Cli_For_Contatos
+                                                           Contatos.Nova_Linha(7)
+                                                           Contatos.Linha.Email = "ana@exemplo.com.br"
+                                                           Assert.Equal("Nome", Recusa(Sub() Contatos.Gravar_Linha()))
+                                                       End Sub)
+        Assert.DoesNotContain(Sql, Function(C) C.StartsWith("INSERT"))
+    End Sub
+
+    <Fact>
     Public Sub Recusas_E_Nomes_Gravados_Vao_Pelo_Que_A_Tela_Le()
         Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
                                                                 Dim Meta As New Classe_Meta_Vendas With {.Linha = New Meta_Venda With {.Descricao = "Janeiro", .Ordem_Filial = 3}}

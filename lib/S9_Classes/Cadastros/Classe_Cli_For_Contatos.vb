@@ -21,6 +21,12 @@ Public Class Classe_Cli_For_Contatos
         Linha.Ordem_Cli_For = Ordem_Cli_For
     End Sub
 
+    ''' <summary>Writes the contact; one without a name is refused (Campo_Obrigatorio_Branco "Nome", the field its screen marks).</summary>
+    Public Overrides Sub Gravar_Linha()
+        If Linha IsNot Nothing AndAlso String.IsNullOrWhiteSpace(Linha.Nome) Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Nome")
+        MyBase.Gravar_Linha()
+    End Sub
+
     ''' <summary>Lists the contacts of the register by name (Atualizar: read again from the database).</summary>
     Public Overloads Sub Pesquisar(Ordem_Cli_For As Integer, Optional Atualizar As Boolean = False)
         _Ordem_Cli_For = Ordem_Cli_For
