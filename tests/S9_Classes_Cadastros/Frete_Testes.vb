@@ -46,6 +46,20 @@ Public Class Frete_Testes
     End Sub
 
     <Fact>
+    Public Sub Cadastro_Da_Transportadora_E_Gravado_Com_A_Classe_Exigida_Nas_Configuracoes()
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                                Dim Transportadora As New Classe_Transportadora
+                                                                Transportadora.Acha1_Frete(5)
+                                                                Transportadora.Linha.CNPJ = "11222333000181"
+                                                                Transportadora.Gerar_Cli_For(True, 50)
+                                                            End Sub, New Dictionary(Of String, IEnumerable) From {
+                                                                {"Frete", {New Frete With {.Ordem = 5, .Codigo = "5", .Nome = "Rápido Sul"}}},
+                                                                {"Configuracoes_Filtros", {New Configuracoes_Filtros With {.Tela = Classe_Cli_For_Configuracoes.Nome_Tela, .Campo = "OBRIGATORIO_CLASSE_CLIENTE", .Valor = "True"}}}})
+        Dim Cadastro = Servidor.Inserida("Cli_For")
+        Assert.Equal({"Rápido Sul", "T", "50"}, {Cadastro("Nome"), Cadastro("Tipo"), Cadastro("Codigo")})
+    End Sub
+
+    <Fact>
     Public Sub Situacao_Do_Transporte_Tem_Os_Codigos_Gravados()
         Assert.Equal("A", JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Situacao_Transporte.Aguardando_Despacho))
         Assert.Equal("P", JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Situacao_Transporte.Parcialmente_Despachado))

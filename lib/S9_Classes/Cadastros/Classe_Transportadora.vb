@@ -41,6 +41,10 @@ Public Class Classe_Transportadora
         End Using
 
         Dim Cadastro As New Classe_Cli_For(True)
+        ' The carrier has no RG, class or delivery address to give, so the register's settings do not require them of it.
+        Cadastro.Configuracao.OBRIGATORIO_RG = False
+        Cadastro.Configuracao.OBRIGATORIO_CLASSE_CLIENTE = False
+        Cadastro.Configuracao.OBRIGATORIO_ENDERECO_ENTREGA = False
         Cadastro.Nova_Linha()
         Cadastro.Linha.Tipo = "T"
         If Informar_Codigo Then
