@@ -558,9 +558,10 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
         Return DirectCast(Activator.CreateInstance(GetType(ObservableCollection(Of )).MakeGenericType(Tipo)), IList)
     End Function
 
-    ''' <summary>The rows the list's context keeps unchanged (none before its first search).</summary>
+    ''' <summary>The rows the list's context keeps unchanged (none before its first search); a row edited in the list is changed.</summary>
     Private Function Linhas_Guardadas() As HashSet(Of Object)
         If _Contexto_Lista Is Nothing Then Return New HashSet(Of Object)
+        _Contexto_Lista.ChangeTracker.DetectChanges()
         Return New HashSet(Of Object)(DirectCast(_Contexto_Lista, IObjectContextAdapter).ObjectContext.ObjectStateManager.
             GetObjectStateEntries(EntityState.Unchanged).Where(Function(E) Not E.IsRelationship).Select(Function(E) E.Entity))
     End Function

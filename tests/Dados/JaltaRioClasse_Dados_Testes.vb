@@ -155,6 +155,19 @@ Public Class JaltaRioClasse_Dados_Testes
     End Sub
 
     <Fact>
+    Public Sub Pesquisa_Repetida_Mantem_A_Linha_Editada_Na_Lista_E_Nao_Gravada()
+        Dim Nome As String = Nothing
+        Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                  Dim Tabelas As New Classe_Tabelas_Preco
+                                                  Tabelas.Pesquisar("")
+                                                  Tabelas.Lista.Cast(Of Tabelas_Preco)().Single().Nome = "Lista A editada"
+                                                  Tabelas.Pesquisar("")
+                                                  Nome = Tabelas.Lista.Cast(Of Tabelas_Preco)().Single().Nome
+                                              End Sub, New Dictionary(Of String, IEnumerable) From {{"Tabelas_Preco", {New Tabelas_Preco With {.Ordem = 1, .Nome = "Lista A"}}}})
+        Assert.Equal("Lista A editada", Nome)
+    End Sub
+
+    <Fact>
     Public Sub Falha_Sem_Erro_Do_Servidor_Vira_Falha_Insercao_Com_A_Causa()
         Dim Causa As New DbUpdateException("falhou", New InvalidOperationException("detalhe"))
 
