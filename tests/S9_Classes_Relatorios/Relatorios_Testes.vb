@@ -18,6 +18,23 @@ Public Class Relatorios_Testes
         Assert.Equal({2, 1, 1}, Grupos.Select(Function(G) G.Linhas.Count))
     End Sub
 
+    <Fact>
+    Public Sub Conta_Nova_Do_Nivel3_E_Gravada_Com_Os_Niveis_1_E_2_Pelos_Quais_O_Plano_Agrupa()
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                                Dim Contas As New Classe_Plano_Contas3
+                                                                Contas.Nova_Linha()
+                                                                Contas.Linha.Codigo = "299"
+                                                                Contas.Linha.Nome = "Aluguel"
+                                                                Contas.Detalhe_Plano_Contas2.Valor_Salvar = 4
+                                                                Contas.Gravar_Linha()
+                                                            End Sub, New Dictionary(Of String, IEnumerable) From {
+                                                                {"Plano_Contas2", {New Plano_Contas2 With {.Ordem = 4, .Codigo = "2", .Nome = "Despesas Fixas", .Ordem_Plano_Contas1 = 2}}},
+                                                                {"Plano_Contas1", {New Plano_Contas1 With {.Ordem = 2, .Codigo = "2", .Nome = "Despesas", .Rec_Desp = "D"}}}})
+        Dim Gravada = Servidor.Inserida("Plano_Contas3")
+        Assert.Equal({"2", "Despesas", "2", "Despesas Fixas", "D"},
+                     {"Codigo_Plano_Contas1", "Nome_Plano_Contas1", "Codigo_Plano_Contas2", "Nome_Plano_Contas2", "Rec_Desp"}.Select(Function(C) Gravada(C)))
+    End Sub
+
     Private Class Linha_Valor
         Public Property Grupo As String
         Public Property Valor As Decimal?

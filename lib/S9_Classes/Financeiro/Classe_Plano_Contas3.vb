@@ -42,15 +42,22 @@ Public Class Classe_Plano_Contas3
         End Set
     End Property
 
-    ''' <summary>Writes the row with the level 2 account chosen in Detalhe_Plano_Contas2 and the kind (Rec_Desp) of its level 1 account.</summary>
+    ''' <summary>
+    ''' Writes the row with the level 2 account chosen in Detalhe_Plano_Contas2, the codes and names of that account and of
+    ''' its level 1 account (which the plan of accounts report groups by) and the kind (Rec_Desp) of the level 1 account.
+    ''' </summary>
     Public Overrides Sub Gravar_Linha()
         If Linha IsNot Nothing Then
             Dim Ordem2 = CInt(Val(Detalhe_Plano_Contas2.Valor_Salvar))
             Linha.Ordem_Plano_Contas2 = Ordem2
-            Linha.Rec_Desp = (From P2 In Contexto_Linha.Set(Of Plano_Contas2)()
-                              Join P1 In Contexto_Linha.Set(Of Plano_Contas1)() On P2.Ordem_Plano_Contas1 Equals P1.Ordem
-                              Where P2.Ordem = Ordem2
-                              Select P1.Rec_Desp).FirstOrDefault()
+            Dim Nivel2 = Contexto_Linha.Set(Of Plano_Contas2)().AsNoTracking().FirstOrDefault(Function(P) P.Ordem = Ordem2)
+            Dim Ordem1 = If(Nivel2 Is Nothing, 0, Nivel2.Ordem_Plano_Contas1)
+            Dim Nivel1 = Contexto_Linha.Set(Of Plano_Contas1)().AsNoTracking().FirstOrDefault(Function(P) P.Ordem = Ordem1)
+            Linha.Codigo_Plano_Contas2 = Nivel2?.Codigo
+            Linha.Nome_Plano_Contas2 = Nivel2?.Nome
+            Linha.Codigo_Plano_Contas1 = Nivel1?.Codigo
+            Linha.Nome_Plano_Contas1 = Nivel1?.Nome
+            Linha.Rec_Desp = Nivel1?.Rec_Desp
         End If
         MyBase.Gravar_Linha()
     End Sub
