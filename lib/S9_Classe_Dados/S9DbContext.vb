@@ -210,10 +210,10 @@ Partial Public Class S9DbContext
         Modelo.Entity(Of View_Movimento_Pesquisa)().Property(Function(V) V.Ordem).HasDatabaseGeneratedOption(ComponentModel.DataAnnotations.Schema.DatabaseGeneratedOption.None)
         ' datetime2 holds every Date value, the empty one included.
         Modelo.Properties(Of DateTime)().Configure(Sub(Campo) Campo.HasColumnType("datetime2"))
-        ' Quantities are typed with 3 decimals (N3: compositions, weighed products, counts, fractions), unit prices and
-        ' costs with 4 (N4); other amounts are money, with 2.
+        ' Quantities are typed with 3 decimals (N3: compositions, weighed products, counts, fractions), unit prices,
+        ' costs and currency quotes with 4 (N4); other amounts are money, with 2.
         Dim Quantidades = {"Quantidade", "Qtde_", "Qtd_", "Saldo", "Estoque_", "Diferenca"}
-        Dim Unitarios = {"Preco", "Preco_Unitario", "Valor_Un", "Preco_Custo", "Preco_Custo_Medio", "Compra_Preco_Lista"}
+        Dim Unitarios = {"Preco", "Preco_Unitario", "Valor_Un", "Preco_Custo", "Preco_Custo_Medio", "Compra_Preco_Lista", "Cotacao"}
         Modelo.Properties(Of Decimal)().Where(Function(P) Quantidades.Any(Function(Q) P.Name.StartsWith(Q)) AndAlso Not P.Name.EndsWith("Casas_Decimais")).Configure(Sub(Campo) Campo.HasPrecision(18, 3))
         Modelo.Properties(Of Decimal)().Where(Function(P) Unitarios.Contains(P.Name)).Configure(Sub(Campo) Campo.HasPrecision(18, 4))
         ' An item's lots and serial numbers are joined to it by Ordem_Movimento_Prod_Serv, which the stock and the reports join on.
