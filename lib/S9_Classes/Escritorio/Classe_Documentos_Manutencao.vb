@@ -59,8 +59,23 @@ Public Class Classe_Documentos_Manutencao
         Return Consulta.OrderByDescending(Function(D) D.Data_Cadastro).ThenByDescending(Function(D) D.Ordem)
     End Function
 
+    ''' <summary>Searches the documents, each with the login of the employee who stored it and the operation of its movement.</summary>
     Public Overrides Sub Pesquisar()
         MyBase.Pesquisar()
+        Dim Documentos = Colecao_View_Documentos.ToList()
+        If Documentos.Count > 0 Then
+            Dim Ordens_Funcionarios = Documentos.Select(Function(D) D.Ordem_Funcionario).Distinct().ToList()
+            Dim Ordens_Movimentos = Documentos.Select(Function(D) D.Ordem_Movimento).Where(Function(M) M <> 0).Distinct().ToList()
+            Dim Logins = Contexto_Lista.Set(Of Funcionarios)().AsNoTracking().Where(Function(F) Ordens_Funcionarios.Contains(F.Ordem)).
+                Select(Function(F) New With {F.Ordem, F.Apelido}).ToList().ToDictionary(Function(F) F.Ordem, Function(F) F.Apelido)
+            Dim Nomes_Operacoes = (From P In Contexto_Lista.Set(Of View_Movimento_Pesquisa)() Join O In Contexto_Lista.Set(Of Operacoes)() On P.Ordem_Operacao Equals O.Ordem
+                                   Where Ordens_Movimentos.Contains(P.Ordem_Movimento) Select P.Ordem_Movimento, O.Nome).ToList().
+                GroupBy(Function(O) O.Ordem_Movimento).ToDictionary(Function(G) G.Key, Function(G) G.First().Nome)
+            For Each Documento In Documentos
+                Documento.Login_Usuario = If(Logins.ContainsKey(Documento.Ordem_Funcionario), Logins(Documento.Ordem_Funcionario), "")
+                Documento.Operacao = If(Nomes_Operacoes.ContainsKey(Documento.Ordem_Movimento), Nomes_Operacoes(Documento.Ordem_Movimento), "")
+            Next
+        End If
         Envia_Propriedade_Alterada("Colecao_View_Documentos")
     End Sub
 
