@@ -177,36 +177,47 @@ Partial Public Class Tela_Rel_Vendas_Com_Desconto : Inherits JaltaRioTela_Acopla
         Pesquisar()
     End Sub
     Private Async Sub Pesquisar()
-        With Me
-            ' Index 0 is the full report, with a choice of output format. Indexes 1 to 3 all print
-            ' by seller with no format choice. Any other index, including -1 when nothing is
-            ' selected, prints nothing.
-            Select Case Combo_Selecao_Vendedor.SelectedIndex()
-                Case 0
-                    Dim Tipo_Impressao As Relatorios.Enum_Tipo_Impressao
-                    Tipo_Impressao = Relatorios.Enum_Tipo_Impressao.Nao_Informado
-                    Dim _Tela_Escolhida_Impressao As Tela_Selecao_Impressao
-                    With Me
-                        ' Only these six output formats are offered for the full report.
-                        _Tela_Escolhida_Impressao = New Tela_Selecao_Impressao(Enumerados.Enum_Tela_Selecao_Impressao.Impressao_Escolhida, Classes.Enum_Tipo_Impressao.Nao_Informado, {Classes.Enum_Tipo_Impressao.Impresso, Classes.Enum_Tipo_Impressao.Excel,
-                                                                                Classes.Enum_Tipo_Impressao.Word_Matricial, Classes.Enum_Tipo_Impressao.Word_X,
-                                                                                Classes.Enum_Tipo_Impressao.Tela,
-                                                                                Classes.Enum_Tipo_Impressao.PDF})
-                    End With
-                    ' Selecionar returns Nao_Informado when no format is chosen.
-                    Tipo_Impressao = _Tela_Escolhida_Impressao.Selecionar(Tela_Raiz, Tela_Em_Si)
-                    _Tela_Escolhida_Impressao = Nothing
-                    If Tipo_Impressao = Relatorios.Enum_Tipo_Impressao.Nao_Informado Then Exit Sub 'Teve que trocar Return por Exit Sub porque não tem como atribuir valor no return dentro de um async eu creio
-                    Controlador.Imprimir_Relatorio(Tipo_Impressao)
-                Case 1
-                    Controlador.Imprimir_Relatorio_Vendedor()
-                Case 2
-                    Controlador.Imprimir_Relatorio_Vendedor()
-                Case 3
-                    Controlador.Imprimir_Relatorio_Vendedor()
-            End Select
+        Try
+            With Me
+                ' Index 0 is the full report, with a choice of output format. Indexes 1 to 3 all print
+                ' by seller with no format choice. Any other index, including -1 when nothing is
+                ' selected, prints nothing.
+                Select Case Combo_Selecao_Vendedor.SelectedIndex()
+                    Case 0
+                        Dim Tipo_Impressao As Relatorios.Enum_Tipo_Impressao
+                        Tipo_Impressao = Relatorios.Enum_Tipo_Impressao.Nao_Informado
+                        Dim _Tela_Escolhida_Impressao As Tela_Selecao_Impressao
+                        With Me
+                            ' Only these six output formats are offered for the full report.
+                            _Tela_Escolhida_Impressao = New Tela_Selecao_Impressao(Enumerados.Enum_Tela_Selecao_Impressao.Impressao_Escolhida, Classes.Enum_Tipo_Impressao.Nao_Informado, {Classes.Enum_Tipo_Impressao.Impresso, Classes.Enum_Tipo_Impressao.Excel,
+                                                                                    Classes.Enum_Tipo_Impressao.Word_Matricial, Classes.Enum_Tipo_Impressao.Word_X,
+                                                                                    Classes.Enum_Tipo_Impressao.Tela,
+                                                                                    Classes.Enum_Tipo_Impressao.PDF})
+                        End With
+                        ' Selecionar returns Nao_Informado when no format is chosen.
+                        Tipo_Impressao = _Tela_Escolhida_Impressao.Selecionar(Tela_Raiz, Tela_Em_Si)
+                        _Tela_Escolhida_Impressao = Nothing
+                        If Tipo_Impressao = Relatorios.Enum_Tipo_Impressao.Nao_Informado Then Exit Sub 'Teve que trocar Return por Exit Sub porque não tem como atribuir valor no return dentro de um async eu creio
+                        Controlador.Imprimir_Relatorio(Tipo_Impressao)
+                    Case 1
+                        Controlador.Imprimir_Relatorio_Vendedor()
+                    Case 2
+                        Controlador.Imprimir_Relatorio_Vendedor()
+                    Case 3
+                        Controlador.Imprimir_Relatorio_Vendedor()
+                End Select
 
-        End With
+            End With
+        Catch ex As S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco
+            ' A blank period is refused by the report: the message is shown and the date box left blank marked.
+            Dim Data_Recusada = If(ex.Nome_Campo = "Data Inicial", DatePicker_Data_Inicial, DatePicker_Data_Final)
+            Data_Recusada.Mensagem_Erro = ex.Message
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, , , , , , , Data_Recusada)
+        Catch ex As S9_Excecao.Excecoes.Validacao.Campo_Incorreto
+            ' A period ending before it starts: the final date is marked.
+            DatePicker_Data_Final.Mensagem_Erro = ex.Message
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, , , , , , , DatePicker_Data_Final)
+        End Try
     End Sub
 
 #End Region
