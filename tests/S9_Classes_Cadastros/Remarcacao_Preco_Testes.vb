@@ -15,4 +15,23 @@ Public Class Remarcacao_Preco_Testes
         Assert.Equal(0D, Classe_Remarcacao_Preco_Regra.Calcular_Preco(Desconto, 2D))
     End Sub
 
+    <Fact>
+    Public Sub Copia_Oferecida_Depois_De_Gravar_Guarda_Os_Precos_De_Antes()
+        Dim Pasta = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
+        Dim Arquivo As String = Nothing
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                                Dim Revisao As New Classe_Remarcacao_Preco_Lista_Produtos(New Classe_Remarcacao_Preco)
+                                                                Revisao.Lista_Regras.Add(New View_Remarcacao_Precos_Regras With {.Ordem_Tabela_Destino = 2})
+                                                                Revisao.Lista_Produtos.Add(New View_Prod_Serv_Remarcacao_Precos With {.Ordem = 9, .Codigo_Prod_Serv = "R2", .Remarcar = True, .Preco_Atual = 2.5D, .Preco_Novo = 1.8D})
+                                                                Assert.Equal(1, Revisao.Gravar_Lista_Produtos())
+                                                                Arquivo = Revisao.Gravar_XML(Pasta)
+                                                            End Sub)
+        Try
+            Assert.Equal(1.8D, Servidor.Inserida("Prod_Serv_Precos")("Preco"))
+            Assert.Equal("2.5", Xml.Linq.XDocument.Load(Arquivo).Root.Element("Produto").Attribute("Preco").Value)
+        Finally
+            IO.Directory.Delete(Pasta, True)
+        End Try
+    End Sub
+
 End Class

@@ -109,7 +109,10 @@ Public Class Classe_Remarcacao_Preco_Lista_Produtos
         End Using
     End Function
 
-    ''' <summary>Writes the new prices of the products left marked into the rule's destination list; returns how many.</summary>
+    ''' <summary>
+    ''' Writes the new prices of the products left marked into the rule's destination list; returns how many. Their
+    ''' Preco_Atual stays the price before, which the export offered after the save (Gravar_XML) backs up.
+    ''' </summary>
     Public Function Gravar_Lista_Produtos() As Integer
         If Indice >= Lista_Regras.Count Then Return 0
         Dim Destino = Lista_Regras(Indice).Ordem_Tabela_Destino
@@ -128,9 +131,6 @@ Public Class Classe_Remarcacao_Preco_Lista_Produtos
             Next
             Contexto.SaveChanges()
         End Using
-        For Each Item In Marcados
-            Item.Preco_Atual = Item.Preco_Novo
-        Next
         Return Marcados.Count
     End Function
 
