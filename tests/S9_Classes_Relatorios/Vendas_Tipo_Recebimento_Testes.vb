@@ -20,4 +20,14 @@ Public Class Vendas_Tipo_Recebimento_Testes
         Assert.Equal({57.89D, 26.32D, 15.79D}, Linhas.Select(Function(L) L.Percentual))
     End Sub
 
+    <Fact>
+    Public Sub Tipos_De_Cartao_Saem_Com_Os_Seus_Nomes()
+        Dim Contas = {Tipos_Conta.Cart_o_de_Cr_dito, Tipos_Conta.Cart_o_de_D_bito, Tipos_Conta.Cart_o_de_Conv_nio}.
+            Select(Function(T, I) New Financeiro_Contas With {.Tipo = CStr(Ex_Enumeradores.Ler_Codigo(T)), .Valor_Total = 30D - I})
+
+        Dim Linhas = Classe_Vendas_Tipo_Recebimento_Relatorio.Totalizar({}, Contas)
+
+        Assert.Equal({"Cartão de Crédito", "Cartão de Débito", "Cartão de Convênio"}, Linhas.Select(Function(L) L.Tipo))
+    End Sub
+
 End Class

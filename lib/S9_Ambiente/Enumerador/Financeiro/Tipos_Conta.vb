@@ -6,9 +6,9 @@ Namespace Enumerador.Financeiro
         Cheque_Prazo
         Carteira
         Receber
-        Cart_o_de_Conv_nio
-        Cart_o_de_Cr_dito
-        Cart_o_de_D_bito
+        <Enumerador(5, "Cartão de Convênio")> Cart_o_de_Conv_nio
+        <Enumerador(6, "Cartão de Crédito")> Cart_o_de_Cr_dito
+        <Enumerador(7, "Cartão de Débito")> Cart_o_de_D_bito
         Duplicata
         Carnê
         Carne
