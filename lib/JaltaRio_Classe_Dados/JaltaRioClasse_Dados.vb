@@ -561,9 +561,10 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
         Return DirectCast(Activator.CreateInstance(GetType(ObservableCollection(Of )).MakeGenericType(Tipo)), IList)
     End Function
 
-    ''' <summary>The rows the context (the list's or the row's) keeps unchanged (none before its first read).</summary>
+    ''' <summary>The rows the context (the list's or the row's) keeps unchanged (none before its first read); a row edited and not yet written is changed.</summary>
     Private Shared Function Linhas_Guardadas(Contexto_Lido As DbContext) As HashSet(Of Object)
         If Contexto_Lido Is Nothing Then Return New HashSet(Of Object)
+        Contexto_Lido.ChangeTracker.DetectChanges()
         Return New HashSet(Of Object)(DirectCast(Contexto_Lido, IObjectContextAdapter).ObjectContext.ObjectStateManager.
             GetObjectStateEntries(EntityState.Unchanged).Where(Function(E) Not E.IsRelationship).Select(Function(E) E.Entity))
     End Function
