@@ -420,6 +420,8 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
                 Leitura = Paginar(Leitura, (Pagina - 1) * _Qtde_Por_Pagina, _Qtde_Por_Pagina + 1)
             End If
 
+            ' A row edited in the list and not yet written is changed, and keeps its edits.
+            If Not Sem_Rastreamento Then _Contexto_Lista?.ChangeTracker.DetectChanges()
             Dim Guardadas = If(Sem_Rastreamento, New HashSet(Of Object), Linhas_Guardadas(_Contexto_Lista))
             Dim Linhas As New List(Of Object)
             For Each Item In Leitura
@@ -561,10 +563,9 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
         Return DirectCast(Activator.CreateInstance(GetType(ObservableCollection(Of )).MakeGenericType(Tipo)), IList)
     End Function
 
-    ''' <summary>The rows the context (the list's or the row's) keeps unchanged (none before its first read); a row edited and not yet written is changed.</summary>
+    ''' <summary>The rows the context (the list's or the row's) keeps unchanged (none before its first read).</summary>
     Private Shared Function Linhas_Guardadas(Contexto_Lido As DbContext) As HashSet(Of Object)
         If Contexto_Lido Is Nothing Then Return New HashSet(Of Object)
-        Contexto_Lido.ChangeTracker.DetectChanges()
         Return New HashSet(Of Object)(DirectCast(Contexto_Lido, IObjectContextAdapter).ObjectContext.ObjectStateManager.
             GetObjectStateEntries(EntityState.Unchanged).Where(Function(E) Not E.IsRelationship).Select(Function(E) E.Entity))
     End Function
