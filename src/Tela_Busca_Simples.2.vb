@@ -109,8 +109,10 @@ Partial Public Class Tela_Busca_Simples(Of Tipo_Contexto As S9DbContext,
         _Espera_Busca_Interna = New Espera_Circular
         _Tela_Sem_Registro = New Tela_Sem_Registro
 
-        ' The controller searched; the results list shows its rows.
+        ' The controller searched; the results list shows its rows, and the panels placed (filter, header, additional)
+        ' bind to it, as when the screen is opened for a selection.
         _Controlador = If(Controlador, Activator.CreateInstance(Of Classe_Dados)())
+        Me.DataContext = _Controlador
         ListBox_Busca.SetBinding(ItemsControl.ItemsSourceProperty, New Binding("Lista") With {.Source = _Controlador})
 
         ' The recent items of this screen.

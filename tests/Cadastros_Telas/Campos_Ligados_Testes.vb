@@ -1,4 +1,5 @@
 Imports System.Text.RegularExpressions
+Imports S9_Ambiente.Enumerador.Financeiro
 Imports S9_Classes
 Imports Xunit
 
@@ -33,7 +34,9 @@ Public Class Campos_Ligados_Testes
     ''' own DataContext (outside templates, columns and styles) names members of the controller the code-behind gives it
     ''' (by ElementName on the root, through the root's path to it): the vale settlement, a holiday, the installments and
     ''' payment cheques panels, the to-do, the NFS-e batch, the settings panels, the e-mail layouts, the referenced documents,
-    ''' the initial stock, the stock count, the price table's payment plan, the export details and others.
+    ''' the initial stock, the stock count, the price table's payment plan, the export details, the quick product search, the
+    ''' agenda's contacts, the serial count, the documents summary, an employee's history, the NF-e query's key, the exit
+    ''' settings' default note model and presence, the employees to group or copy appointments to, and others.
     ''' </summary>
     <Fact>
     Public Sub Controles_Ligados_A_Membros_Do_Controlador()
@@ -61,6 +64,29 @@ Public Class Campos_Ligados_Testes
         Ligados("UC_Configura_Preco_Plano_Pagamento", GetType(Classe_Tabelas_Preco), "", "Parcela", "Tipo_Intervalo", "Qtde", "Perc_Total")
         Ligados("UC_Adicionar_Detalhe_Exportacao", GetType(Movimento_Item), "", "Text_Drawback", "Text_Numero_RE", "Text_Chave_da_NFe", "Text_Quantidade")
         Ligados("UC_Funcionarios_Cadastrais", GetType(Classe_Funcionarios), "", "Estado")
+        Ligados("Tela_Agenda_Busca_Contatos", GetType(Classe_Agenda), "", "Lista_Contatos")
+        Ligados("Tela_ProdServ_Busca", GetType(Classe_ProdServ), "", "Lista_Busca")
+        Ligados("UC_Contangem_Produtos_Series", GetType(Object), "", "Grid_Series")
+        Ligados("UC_Documento_Manutencao_Resumo", GetType(Classe_Documentos_Manutencao), "", "DataGrid_Documentos")
+        Ligados("UC_Funcionarios_Historico", GetType(Classe_Funcionarios), "", "Lista_Historico")
+        Ligados("Tela_Consult_NFe", GetType(Classe_Movimento_NFe), "", "Text_Chave_Acesso")
+        Ligados("UC_Saidas_Configuracoes_Padroes_Entrar_Tela", GetType(Classe_Configuracoes_Tela_Saida), "", "Combo_Modelo_Nota", "ComboBox_Valor_Presencial")
+        Ligados("Tela_Compromissos_Agrupamento", GetType(Classe_Compromissos_Agrupamento), "", "ListBox_Sem_Agrupamento")
+        Ligados("UC_Compromissos_Edicao", GetType(Classe_Compromissos), "", "ListBox_Lista_Funcionarios_Copia")
+    End Sub
+
+    ''' <summary>
+    ''' The receipt cheques panel's interval unit list shows each unit by the member its DisplayMemberPath names and gives
+    ''' the unit chosen by its SelectedValuePath: choosing Meses makes the cheques monthly.
+    ''' </summary>
+    <Fact>
+    Public Sub Cheques_Recebidos_Escolhem_Meses_Como_Unidade_Do_Intervalo()
+        Dim Combo = XElement.Parse(Fonte("UC_Rec_Cheques_v2.xaml")).Descendants().Single(Function(E) CStr(E.Attribute(X + "Name")) = "ComboBox_Tipo_Intervalo")
+        Dim Cheques As New Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2(Pagar_Receber.Receber)
+        Dim Valor = Function(Item As Object, Caminho As String) Item.GetType().GetProperty(Caminho)?.GetValue(Item)
+        Dim Meses = Cheques.Tipos_De_Intervalo.Cast(Of Object)().Single(Function(I) CStr(Valor(I, CStr(Combo.Attribute("DisplayMemberPath")))) = "Meses")
+        Cheques.Tipo_Intervalo = CType(Valor(Meses, CStr(Combo.Attribute("SelectedValuePath"))), Unidade_Medida_Intervalo)
+        Assert.Equal(Unidade_Medida_Intervalo.Meses, Cheques.Tipo_Intervalo)
     End Sub
 
     Private Shared ReadOnly X As XNamespace = "http://schemas.microsoft.com/winfx/2006/xaml"

@@ -16,6 +16,13 @@ Public Class Classe_Compromissos_Agrupamento
     ''' <summary>The members of the grouping being edited.</summary>
     Public ReadOnly Property Controlador_Funcionarios_Agrupamento As New S9Classe_Dados(Of Compromissos_Agrupamento_Funcionarios)(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
 
+    ''' <summary>The active employees, by nickname, that the screen offers to add to the grouping.</summary>
+    Public ReadOnly Property Lista_Funcionarios As List(Of Funcionarios)
+        Get
+            Return Contexto_Lista.Set(Of Funcionarios)().AsNoTracking().Where(Function(F) Not F.Inativo).OrderBy(Function(F) F.Apelido).ToList()
+        End Get
+    End Property
+
     ''' <summary>A new grouping of the user, without members.</summary>
     Public Overrides Sub Nova_Linha()
         MyBase.Nova_Linha()

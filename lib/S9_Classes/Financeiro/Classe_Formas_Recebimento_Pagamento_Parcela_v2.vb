@@ -102,12 +102,18 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_v2
         End Set
     End Property
 
-    ''' <summary>The units Tipo_Intervalo offers.</summary>
-    Public ReadOnly Property Tipos_De_Intervalo As Array
+    ''' <summary>The units Tipo_Intervalo offers, as the cheques panel lists them: the unit (Id) by its name (Nome_Exibicao).</summary>
+    Public ReadOnly Property Tipos_De_Intervalo As List(Of Tipo_De_Intervalo)
         Get
-            Return [Enum].GetValues(GetType(Unidade_Medida_Intervalo))
+            Return [Enum].GetValues(GetType(Unidade_Medida_Intervalo)).Cast(Of Unidade_Medida_Intervalo)().
+                Select(Function(U) New Tipo_De_Intervalo With {.Id = U, .Nome_Exibicao = U.ToString()}).ToList()
         End Get
     End Property
+
+    Public Class Tipo_De_Intervalo
+        Public Property Id As Unidade_Medida_Intervalo
+        Public Property Nome_Exibicao As String
+    End Class
 
     ''' <summary>The total of the installments entered.</summary>
     Public ReadOnly Property Total As Decimal
