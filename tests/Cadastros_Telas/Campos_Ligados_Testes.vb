@@ -73,6 +73,9 @@ Public Class Campos_Ligados_Testes
         Ligados("UC_Saidas_Configuracoes_Padroes_Entrar_Tela", GetType(Classe_Configuracoes_Tela_Saida), "", "Combo_Modelo_Nota", "ComboBox_Valor_Presencial")
         Ligados("Tela_Compromissos_Agrupamento", GetType(Classe_Compromissos_Agrupamento), "", "ListBox_Sem_Agrupamento")
         Ligados("UC_Compromissos_Edicao", GetType(Classe_Compromissos), "", "ListBox_Lista_Funcionarios_Copia")
+        Ligados("Tela_SAT_Log", GetType(Classe_SAT_Extrair_Logs), "", "Lista_Log_SAT")
+        Ligados("UC_Movimento_Troca_Modelo_Nota", GetType(Object), "", "Combo_Modelo_Nota")
+        Ligados("UC_Movimento_Troca_Presencial", GetType(Object), "", "ComboBox_Valor_Presencial_Troca")
     End Sub
 
     ''' <summary>
