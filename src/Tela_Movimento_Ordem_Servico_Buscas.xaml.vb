@@ -238,7 +238,9 @@ Public Class Tela_Movimento_Ordem_Servico_Buscas
         ' the raising code have returned.
         Dispatcher.BeginInvoke( _
             Sub()
-                Focus_ItemSource_DataGrid_KeyDown(e.Itemsource, e.Sender, e.Nome_do_Metodo, e.Argumentos_do_Metodo)
+                ' The wait indicator B_Buscar showed leaves first, so the orders found can be selected.
+                Modulo_Animacoes.Ocultar_Tela(_Espera_Pesquisa, 300, 0, True,
+                    Sub() Focus_ItemSource_DataGrid_KeyDown(e.Itemsource, e.Sender, e.Nome_do_Metodo, e.Argumentos_do_Metodo))
             End Sub)
 
     End Sub

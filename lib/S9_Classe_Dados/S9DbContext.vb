@@ -208,6 +208,8 @@ Partial Public Class S9DbContext
         Modelo.Types().Configure(Sub(Tabela) Tabela.HasKey("Ordem"))
         ' A movement's search row carries the movement's key (the searches open the movement by it).
         Modelo.Entity(Of View_Movimento_Pesquisa)().Property(Function(V) V.Ordem).HasDatabaseGeneratedOption(ComponentModel.DataAnnotations.Schema.DatabaseGeneratedOption.None)
+        ' So does a service order's data: the screens open an order (Movimento_Ordem_Servico_Detalhe.Ordem) as its movement.
+        Modelo.Entity(Of Movimento_Ordem_Servico)().Property(Function(O) O.Ordem).HasDatabaseGeneratedOption(ComponentModel.DataAnnotations.Schema.DatabaseGeneratedOption.None)
         ' datetime2 holds every Date value, the empty one included.
         Modelo.Properties(Of DateTime)().Configure(Sub(Campo) Campo.HasColumnType("datetime2"))
         ' Quantities are typed with 3 decimals (N3: compositions, weighed products, counts, fractions), unit prices,

@@ -76,6 +76,7 @@ Public Class Campos_Ligados_Testes
         Ligados("Tela_SAT_Log", GetType(Classe_SAT_Extrair_Logs), "", "Lista_Log_SAT")
         Ligados("UC_Movimento_Troca_Modelo_Nota", GetType(Object), "", "Combo_Modelo_Nota")
         Ligados("UC_Movimento_Troca_Presencial", GetType(Object), "", "ComboBox_Valor_Presencial_Troca")
+        Ligados("Tela_Movimento_Ordem_Servico_Buscas", GetType(Classe_Saida_Tela_Ordem_Servico_Lancamento), "", "DataGrid_Resultados")
     End Sub
 
     ''' <summary>

@@ -16,4 +16,24 @@ Public Class Ordem_Servico_Lancamento_Testes
         OS.Validar_Dados_Aba_Geral()
     End Sub
 
+    ''' <summary>
+    ''' The service order search (Tela_Movimento_Ordem_Servico_Buscas) lists the orders as the rows it selects
+    ''' (Movimento_Ordem_Servico_Detalhe); a new order's data is saved under its movement's key, so the Ordem of the row
+    ''' selected opens that order (Editar, Acha1).
+    ''' </summary>
+    <Fact>
+    Public Sub Busca_Lista_As_Ordens_Que_Abre_Pela_Chave_Do_Movimento()
+        Dim Busca As Classe_Saida_Tela_Ordem_Servico_Lancamento = Nothing
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                                Busca = New Classe_Saida_Tela_Ordem_Servico_Lancamento
+                                                                Busca.Pesquisar("")
+                                                                Dim OS As New Classe_Movimento_Ordem_Servico
+                                                                OS.Nova_Linha()
+                                                                OS.Gravar_Linha(41)
+                                                            End Sub)
+        Assert.IsType(Of Collections.ObjectModel.ObservableCollection(Of S9_Classe_Dados.Movimento_Ordem_Servico_Detalhe))(Busca.Lista)
+        Assert.Contains("[Movimento_Ordem_Servico_Detalhe]", Assert.Single(Servidor.Comandos, Function(C) C.Contains("[View_Movimento_Pesquisa]")))
+        Assert.Equal(41, CInt(Servidor.Inserida("Movimento_Ordem_Servico")("Ordem")))
+    End Sub
+
 End Class

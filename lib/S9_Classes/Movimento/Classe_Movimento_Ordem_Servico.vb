@@ -143,6 +143,8 @@ Public Class Classe_Movimento_Ordem_Servico
 
     Public Overloads Sub Gravar_Linha(Ordem_Movimento As Integer)
         Linha.Ordem_Movimento = Ordem_Movimento
+        ' A new order's data takes its movement's key, by which the screens open the order.
+        If Linha_Nova Then Linha.Ordem = Ordem_Movimento
         Gravar_Linha()
     End Sub
 

@@ -102,8 +102,7 @@ Public Class Classe_Saida_Tela_Ordem_Servico
     Public Overrides Sub Gravar_Linha()
         MyBase.Gravar_Linha()
         If Linha.Ordem <> 0 AndAlso Controlador_Movimento_Ordem_Servico.Linha IsNot Nothing Then
-            Controlador_Movimento_Ordem_Servico.Linha.Ordem_Movimento = Linha.Ordem
-            Controlador_Movimento_Ordem_Servico.Gravar_Linha()
+            Controlador_Movimento_Ordem_Servico.Gravar_Linha(Linha.Ordem)
         End If
     End Sub
 

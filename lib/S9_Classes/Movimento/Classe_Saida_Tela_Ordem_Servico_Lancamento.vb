@@ -37,6 +37,16 @@ Public Class Classe_Saida_Tela_Ordem_Servico_Lancamento
         Return New Classe_Saida_Tela_Ordem_Servico_Configuracoes_Lancamento
     End Function
 
+    ''' <summary>
+    ''' The service orders the movement search finds (its filters: customer, technician, period, details), as the order
+    ''' search lists them and opens the one selected (Movimento_Ordem_Servico_Detalhe), the newest first.
+    ''' </summary>
+    Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
+        Dim Movimentos = DirectCast(MyBase.Monta_Query_Pro(Contexto_Pesquisa), IQueryable(Of View_Movimento_Pesquisa))
+        Return From M In Movimentos Join O In Contexto_Pesquisa.Set(Of Movimento_Ordem_Servico_Detalhe)() On M.Ordem_Movimento Equals O.Ordem_Movimento
+               Order By M.Data Descending, O.Ordem Descending Select O
+    End Function
+
     Private _Lista_Produtos_Sem_Cadastro As New List(Of String)
 
     ''' <summary>The names of products without registration given in earlier orders, offered while one is typed.</summary>
