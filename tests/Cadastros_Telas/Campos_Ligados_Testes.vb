@@ -77,6 +77,7 @@ Public Class Campos_Ligados_Testes
         Ligados("UC_Movimento_Troca_Modelo_Nota", GetType(Object), "", "Combo_Modelo_Nota")
         Ligados("UC_Movimento_Troca_Presencial", GetType(Object), "", "ComboBox_Valor_Presencial_Troca")
         Ligados("Tela_Movimento_Ordem_Servico_Buscas", GetType(Classe_Saida_Tela_Ordem_Servico_Lancamento), "", "DataGrid_Resultados")
+        Ligados("Tela_Varias_Grades", GetType(Classe_Importacao_Xml_Grades), "", "Buscar_Cor", "Buscar_Cor_Nome", "Lista_Combinacao")
     End Sub
 
     ''' <summary>
@@ -91,6 +92,16 @@ Public Class Campos_Ligados_Testes
         Dim Meses = Cheques.Tipos_De_Intervalo.Cast(Of Object)().Single(Function(I) CStr(Valor(I, CStr(Combo.Attribute("DisplayMemberPath")))) = "Meses")
         Cheques.Tipo_Intervalo = CType(Valor(Meses, CStr(Combo.Attribute("SelectedValuePath"))), Unidade_Medida_Intervalo)
         Assert.Equal(Unidade_Medida_Intervalo.Meses, Cheques.Tipo_Intervalo)
+    End Sub
+
+    ''' <summary>The split of an XML item over sizes lists the sizes of the colour chosen by their names, each standing for its grade.</summary>
+    <Fact>
+    Public Sub Tamanhos_Da_Cor_Sao_Listados_Pelo_Nome()
+        Dim Lista = XElement.Parse(Fonte("Tela_Varias_Grades.xaml")).Descendants().Single(Function(E) CStr(E.Attribute(X + "Name")) = "Lista_Combinacao")
+        Dim Tamanho As New Classe_Importacao_Xml_Grades.Item_Combinacao With {
+            .Tamanho = New Classe_Importacao_Xml_Grades.Item_Nome With {.Nome = "M"}, .Grade = New S9_Classe_Dados.View_Prod_Serv_Grade With {.Ordem = 7}}
+        Dim Valor = Function(Caminho As String) Caminho.Split("."c).Aggregate(CObj(Tamanho), Function(Item, Parte) Item.GetType().GetProperty(Parte)?.GetValue(Item))
+        Assert.Equal({"M", "7"}, {CStr(Valor(CStr(Lista.Attribute("DisplayMemberPath")))), CStr(Valor(CStr(Lista.Attribute("SelectedValuePath"))))})
     End Sub
 
     Private Shared ReadOnly X As XNamespace = "http://schemas.microsoft.com/winfx/2006/xaml"

@@ -51,7 +51,7 @@ Public Class Classe_Importacao_Xml_Grades
         End If
     End Sub
 
-    Public ReadOnly Property Detalhes_Cor As New Detalhes_Sub_Tabela(Of Cores)(S9DbContext.Conexao, "Codigo", "Codigo", "Ordem")
+    Public ReadOnly Property Detalhes_Cor As New Detalhes_Sub_Tabela(Of Cores)(S9DbContext.Conexao, "Codigo", "Nome", "Ordem")
 
     Public ReadOnly Property Lista_Combinacao As New ObservableCollection(Of Item_Combinacao)
 
