@@ -113,7 +113,8 @@ Public Class Serie_Item_Testes
 
     ''' <summary>
     ''' The ESTOQUE button effects the stock of a sale's written item (Estoque_Det) and marks it as the save does: its lot
-    ''' L1 counts its 4 and its serial number 7 is taken, no longer available.
+    ''' L1 counts its 4, its serial number 7 is taken, no longer available, and the movement's search row, which the
+    ''' movement searches and the cashier's list of sales to receive read, is effected too.
     ''' </summary>
     <Fact>
     Public Sub Estoque_Efetivado_Pelo_Botao_Marca_O_Lote_E_A_Serie_Do_Item()
@@ -122,7 +123,8 @@ Public Class Serie_Item_Testes
             {"Movimento", {New Movimento With {.Ordem = 5}}},
             {"View_Movimento_Prod_Serv_Lote", {New View_Movimento_Prod_Serv_Lote With {.Ordem = 21, .Ordem_Movimento = 5, .Ordem_Movimento_Prod_Serv = 11, .Ordem_Prod_Serv_Lote = 9, .Lote = "L1", .Quantidade_Itens = 4D}}},
             {"View_Movimento_Prod_Serv_Serie", {New View_Movimento_Prod_Serv_Serie With {.Ordem = 31, .Ordem_Movimento = 5, .Ordem_Movimento_Prod_Serv = 11, .Ordem_Prod_Serv = 5, .Ordem_Prod_Serv_Serie = 7, .Serie = "S1"}}},
-            {"Prod_Serv_Serie", {New Prod_Serv_Serie With {.Ordem = 7, .Ordem_Prod_Serv = 5, .Serie = "S1", .Disponivel = True}}}}
+            {"Prod_Serv_Serie", {New Prod_Serv_Serie With {.Ordem = 7, .Ordem_Prod_Serv = 5, .Serie = "S1", .Disponivel = True}}},
+            {"View_Movimento_Pesquisa", {New View_Movimento_Pesquisa With {.Ordem = 5, .Ordem_Movimento = 5}}}}
         Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
             Sub()
                 Dim Venda As New Classe_Movimento_Saida_Tela_Saida
@@ -137,29 +139,6 @@ Public Class Serie_Item_Testes
         Assert.Equal(4D, Servidor.Atualizada("View_Movimento_Prod_Serv_Lote")("@0"))
         Assert.Equal(1D, Servidor.Atualizada("View_Movimento_Prod_Serv_Serie")("@0"))
         Assert.Equal(False, Servidor.Atualizada("Prod_Serv_Serie")("@0"))
-    End Sub
-
-    ''' <summary>
-    ''' A sale's stock effected with the ESTOQUE button is effected on its search row too, which the movement searches and
-    ''' the cashier's list of sales to receive read.
-    ''' </summary>
-    <Fact>
-    Public Sub Estoque_Efetivado_Pelo_Botao_Marca_A_Linha_De_Pesquisa()
-        Dim Linhas As New Dictionary(Of String, IEnumerable) From {
-            {"View_Movimento_Prod_Serv", {New View_Movimento_Prod_Serv With {.Ordem = 11, .Ordem_Movimento = 5, .Ordem_Prod_Serv = 5, .Quantidade = 4D}}},
-            {"Movimento", {New Movimento With {.Ordem = 5}}},
-            {"View_Movimento_Pesquisa", {New View_Movimento_Pesquisa With {.Ordem = 5, .Ordem_Movimento = 5}}}}
-        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
-            Sub()
-                Dim Venda As New Classe_Movimento_Saida_Tela_Saida
-                Venda.Nova_Linha()
-                Dim Item = Venda.Controlador_Itens.Instanciar_Linha()
-                Item.Linha_Banco_Dados.Ordem = 11
-                Item.Linha_Banco_Dados.Ordem_Prod_Serv = 5
-                Item.Quantidade = 4D
-                Venda.Estoque_Det_De_Item(Item).Salva()
-            End Sub, Linhas)
-
         Dim Marcada = Servidor.Comandos.FindIndex(Function(C) C.StartsWith("UPDATE [dbo].[View_Movimento_Pesquisa]"))
         Assert.Contains("[Estoque_Efetivado] = @0", Servidor.Comandos(Marcada))
         Assert.Equal(True, Servidor.Valores(Marcada)("@0"))
