@@ -12,6 +12,8 @@ Public Class Encomenda_Valida_Estoque_Testes
         Dim Sem_Estoque As New Encomendas With {.Ordem = 3, .Ordem_Filial = 1, .Ordem_Prod_Serv = 8, .Quantidade = 2, .Data = #2026-12-01#}
         Classe_Movimento_Encomendas.Distribuir_Estoque({Posterior, Sem_Estoque, Anterior}, Function(E) If(E.Ordem = 1, 4D, -1D))
         Assert.Equal({3D, 2D, 0D}, {Anterior.Quantidade_Disponivel, Posterior.Quantidade_Disponivel, Sem_Estoque.Quantidade_Disponivel})
+        ' What each takes is reserved for it, so a run for one customer and a new order leave it out (Estoque_Disponivel).
+        Assert.Equal({True, True, False}, {Anterior.Reservado, Posterior.Reservado, Sem_Estoque.Reservado})
     End Sub
 
 End Class

@@ -15,6 +15,20 @@ Public Class Hub_Entrada_Encomendas_Testes
         Assert.Equal("Cliente", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Classe_Movimento_Encomendas.Validar(Encomenda)).Nome_Campo)
     End Sub
 
+    ''' <summary>Buscar a second time on the orders screen reads the orders stored since (order 3), not the first result again.</summary>
+    <Fact>
+    Public Sub Cada_Busca_Le_As_Encomendas_Gravadas()
+        Dim Gravadas As New List(Of Encomendas) From {New Encomendas With {.Ordem = 1, .Sequencia = 1}}
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Controlador As New Classe_Movimento_Encomendas
+                Controlador.Executa_Pesquisa()
+                Gravadas.Add(New Encomendas With {.Ordem = 3, .Sequencia = 3})
+                Controlador.Executa_Pesquisa()
+                Assert.Equal({1, 3}, Controlador.Lista.Cast(Of View_Encomendas)().Select(Function(E) E.Sequencia).OrderBy(Function(S) S).ToArray())
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Encomendas", Gravadas}})
+    End Sub
+
     <Fact>
     Public Sub Pedidos_De_Compra_Um_Por_Fornecedor_E_Sem_Fornecedor_Fica_De_Fora()
         Dim Encomendas = {New Encomendas With {.Ordem = 1, .Ordem_Fornecedor = 7}, New Encomendas With {.Ordem = 2, .Ordem_Fornecedor = 0},

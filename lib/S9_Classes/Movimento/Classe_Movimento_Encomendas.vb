@@ -421,6 +421,8 @@ Public Class Classe_Movimento_Encomendas
             Dim Disponivel = Estoque(Ordenadas(0)) + Ordenadas.Skip(1).Where(Function(E) E.Reservado).Sum(Function(E) E.Quantidade_Disponivel)
             For Each Encomenda In Ordenadas
                 Encomenda.Quantidade_Disponivel = Math.Max(Math.Min(Disponivel, Encomenda.Quantidade), 0D)
+                ' What an order takes is reserved for it, so Estoque_Disponivel leaves it out of the next runs and orders.
+                Encomenda.Reservado = Encomenda.Quantidade_Disponivel > 0
                 Disponivel -= Encomenda.Quantidade_Disponivel
             Next
         Next
@@ -445,6 +447,14 @@ Public Class Classe_Movimento_Encomendas
 #End Region
 
 #Region "Busca"
+    ''' <summary>With no search given (the panel's Buscar and F11), reads the orders of the filters as they are now.</summary>
+    Public Overrides Sub Executa_Pesquisa(Optional Consulta As IQueryable = Nothing, Optional Pagina As Integer = 0, Optional Atualizar As Boolean = False,
+                                          Optional Sem_Rastreamento As Boolean = False, Optional Acrescentar As Boolean = False,
+                                          Optional Selecionar_Primeira As Boolean = False, Optional Sem_Evento As Boolean = False)
+        If Consulta Is Nothing Then Consulta = Monta_Query_Pro(Contexto_Lista)
+        MyBase.Executa_Pesquisa(Consulta, Pagina, Atualizar, Sem_Rastreamento, Acrescentar, Selecionar_Primeira, Sem_Evento)
+    End Sub
+
     ''' <summary>The orders of the search filters, newest first, as the grid shows them.</summary>
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
         Dim Filial = Classe_Configuracoes_Filtros_Movimento.Ordem_Detalhe(Detalhe_Filial_Busca)
