@@ -349,9 +349,14 @@ Public Class Movimento_Saida_Testes
             End Sub, New Dictionary(Of String, IEnumerable) From {{"Movimento_Documentos_Fiscais", {Nota_101}}})
     End Sub
 
-    ''' <summary>Two sales in a row on one screen: the second's NF-e asks its own exit date, not the first's 21/12 15:45.</summary>
-    <Fact>
-    Public Sub Cada_Venda_Da_Tela_Pede_A_Sua_Data_De_Saida()
+    ''' <summary>
+    ''' Two sales in a row on one screen, the second new or a saved one opened from the search (Reaberta): the second's
+    ''' NF-e asks its own exit date, not the first's 21/12 15:45.
+    ''' </summary>
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub Cada_Venda_Da_Tela_Pede_A_Sua_Data_De_Saida(Reaberta As Boolean)
         Dim Pedidos As Integer = 0
         Consultas_Traduzidas_Testes.Servidor(
             Sub()
@@ -366,10 +371,10 @@ Public Class Movimento_Saida_Testes
                                                                  NFe.Dados_Hora_Saida_NFe.Preenchido = True
                                                              End Sub
                 NFe.Enviar_NFe_Movimento(S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe).Wait()
-                Venda.Nova_Linha()
+                If Reaberta Then Assert.True(Venda.Acha1(1L)) Else Venda.Nova_Linha()
                 Assert.Null(NFe.Dados_Hora_Saida_NFe.Data_Hora())
                 NFe.Enviar_NFe_Movimento(S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe).Wait()
-            End Sub)
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Movimento", {New Movimento With {.Ordem = 1, .Sequencia = 101, .Ordem_Filial = 3, .Entrada_Saida = "S"}}}})
         Assert.Equal(2, Pedidos)
     End Sub
 

@@ -690,18 +690,22 @@ Public MustInherit Class Classe_Movimento
         End If
         If _Controlador_Formas_Recebimento_Pagamento IsNot Nothing Then _Controlador_Formas_Recebimento_Pagamento.Nova_Linha()
         ' The new movement's note asks its own exit date.
-        If _Controlador_Movimento_NFe IsNot Nothing Then
-            With _Controlador_Movimento_NFe.Dados_Hora_Saida_NFe
-                .Preenchido = False
-                .Data_Saida_Sem_Hora = Nothing
-                .Hora_Saida = ""
-            End With
-        End If
+        Limpar_Hora_Saida_NFe()
         Linha.Entrada_Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Entrada_Saida_Enum))
         If _Controlador_Operacoes IsNot Nothing AndAlso _Controlador_Operacoes.Linha IsNot Nothing Then Linha.Tipo_Operacao = _Controlador_Operacoes.Linha.Tipo
         Controlador_Itens.Controlador_Movimento = Me
         Controlador_Itens.Inicia_Lista_Editavel()
         Movimento_Alterado = False
+    End Sub
+
+    ''' <summary>The note's exit date is asked again (Chama_Tela_Data_Saida).</summary>
+    Private Sub Limpar_Hora_Saida_NFe()
+        If _Controlador_Movimento_NFe Is Nothing Then Exit Sub
+        With _Controlador_Movimento_NFe.Dados_Hora_Saida_NFe
+            .Preenchido = False
+            .Data_Saida_Sem_Hora = Nothing
+            .Hora_Saida = ""
+        End With
     End Sub
 
     ''' <summary>
@@ -712,6 +716,8 @@ Public MustInherit Class Classe_Movimento
     Public Overrides Function Acha1(Ordem As Long, Optional Incluir As String() = Nothing, Optional Novo_Contexto As Boolean = False) As Boolean
         If Not MyBase.Acha1(Ordem, Incluir, Novo_Contexto) Then Return False
         _Controlador_DAV = Nothing
+        ' The movement read asks its own exit date too, not the one the movement before was sent with.
+        Limpar_Hora_Saida_NFe()
         If _Controlador_Formas_Recebimento_Pagamento IsNot Nothing Then _Controlador_Formas_Recebimento_Pagamento.Acha1(Linha.Ordem)
         Controlador_Itens.Controlador_Movimento = Me
         Controlador_Itens.Pesquisar()
