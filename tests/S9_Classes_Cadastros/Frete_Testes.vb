@@ -46,7 +46,7 @@ Public Class Frete_Testes
     End Sub
 
     <Fact>
-    Public Sub Cadastro_Da_Transportadora_E_Gravado_Com_A_Classe_Exigida_Nas_Configuracoes()
+    Public Sub Cadastro_Da_Transportadora_E_Gravado_Na_Filial_Atual_Com_A_Classe_Exigida_Nas_Configuracoes()
         Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
                                                                 Dim Transportadora As New Classe_Transportadora
                                                                 Transportadora.Acha1_Frete(5)
@@ -57,6 +57,8 @@ Public Class Frete_Testes
                                                                 {"Configuracoes_Filtros", {New Configuracoes_Filtros With {.Tela = Classe_Cli_For_Configuracoes.Nome_Tela, .Campo = "OBRIGATORIO_CLASSE_CLIENTE", .Valor = "True"}}}})
         Dim Cadastro = Servidor.Inserida("Cli_For")
         Assert.Equal({"Rápido Sul", "T", "50"}, {Cadastro("Nome"), Cadastro("Tipo"), Cadastro("Codigo")})
+        ' The current branch, so a customer search limited to it lists the carrier.
+        Assert.Equal(3, Cadastro("Ordem_Filial"))
     End Sub
 
     <Fact>

@@ -15,4 +15,16 @@ Public Class Funcionarios_Filiais_Testes
         Assert.Equal({"SP", "2", "True", "7"}, New String() {Destino.UF, Destino.Financeiro_Multa.ToString(), Destino.Somente_Dias_Abertos.ToString(), Destino.Ordem_Operacao_Estadual.ToString()})
     End Sub
 
+    ''' <summary>The employees search with branch 7 in its branch box reads the employees who may log into it (Funcionarios_Filiais).</summary>
+    <Fact>
+    Public Sub Busca_De_Funcionarios_Le_Os_Da_Filial_Escolhida()
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Controlador As New Classe_Funcionarios
+                Controlador.Controlador_Filtro.Detalhe_Filial.Valor_Salvar = 7
+                Controlador.Pesquisar("")
+            End Sub)
+        Assert.Contains(Servidor.Comandos, Function(C) C.Contains("FROM [dbo].[Funcionarios] AS [Extent1]") AndAlso C.Contains("[dbo].[Funcionarios_Filiais]"))
+    End Sub
+
 End Class

@@ -73,7 +73,11 @@ Public Class Classe_Funcionarios
     End Sub
 
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
-        Dim Consulta = Filtrar(Contexto_Pesquisa.Set(Of Funcionarios)(), _Texto_Pesquisa, Controlador_Filtro, Id_Gerente)
+        Dim Linhas As IQueryable(Of Funcionarios) = Contexto_Pesquisa.Set(Of Funcionarios)()
+        ' The branch chosen lists the employees who may log into it, as the employees report does.
+        Dim Filial = Classe_Configuracoes_Filtros_Movimento.Ordem_Detalhe(Controlador_Filtro.Detalhe_Filial)
+        If Filial <> 0 Then Linhas = Classe_Funcionarios_Relatorio.Escolher(Linhas, Contexto_Pesquisa.Set(Of Funcionarios_Filiais)(), 0, Filial, 0, 0, 0, 0)
+        Dim Consulta = Filtrar(Linhas, _Texto_Pesquisa, Controlador_Filtro, Id_Gerente)
         If Nao_Pesquisar_Atual AndAlso Ambiente.Usuario_Atual.Instancia IsNot Nothing Then
             Dim Atual = CInt(Ambiente.Usuario_Atual.Instancia.Ordem)
             Consulta = Consulta.Where(Function(F) F.Ordem <> Atual)

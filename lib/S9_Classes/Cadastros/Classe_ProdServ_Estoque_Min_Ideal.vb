@@ -29,8 +29,12 @@ Public Class Classe_ProdServ_Estoque_Min_Ideal
         For Each Filial In Filiais
             Dim Item = Linhas.FirstOrDefault(Function(E) E.Ordem_Filial = Filial.Ordem)
             If Item Is Nothing Then
-                Item = New View_Prod_Serv_Estoque_Min_Ideal With {.Ordem_Prod_Serv = Ordem_Prod_Serv, .Ordem_Filial = Filial.Ordem}
-                Contexto_Lista.Set(Of View_Prod_Serv_Estoque_Min_Ideal)().Add(Item)
+                ' The row an earlier search added and nothing wrote yet is listed again, with what was typed in it.
+                Item = Contexto_Lista.Set(Of View_Prod_Serv_Estoque_Min_Ideal)().Local.FirstOrDefault(Function(E) E.Ordem_Filial = Filial.Ordem)
+                If Item Is Nothing Then
+                    Item = New View_Prod_Serv_Estoque_Min_Ideal With {.Ordem_Prod_Serv = Ordem_Prod_Serv, .Ordem_Filial = Filial.Ordem}
+                    Contexto_Lista.Set(Of View_Prod_Serv_Estoque_Min_Ideal)().Add(Item)
+                End If
                 Lista.Add(Item)
             End If
             Item.Codigo_Filial = Filial.Codigo

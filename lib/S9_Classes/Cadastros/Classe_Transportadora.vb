@@ -67,8 +67,9 @@ Public Class Classe_Transportadora
             .Bairro = Linha.Bairro
             .Cidade = Linha.Cidade
             .Estado = Linha.Estado
-            .Ordem_Filial = Ambiente.Filial_Atual.Instancia.Ordem
         End With
+        ' The register writes the branch of its branch box (Classe_Cli_For.Gravar_Linha): the carrier's is the current one.
+        Cadastro.Detalhe_Filial.Valor_Salvar = Ambiente.Filial_Atual.Instancia.Ordem
         Cadastro.Gravar_Linha()
 
         Linha.Ordem_Cli_For = Cadastro.Linha.Ordem
