@@ -234,17 +234,18 @@ Partial Public Class Tela_Financeiro_Minha_Lista_Custodia_Cheques
         Confirmado = Await Controlador_Dados.Custodiar_Cheques_Selecionados(Controlador.Lista_Selecionados)
 
         If Confirmado Then
+            ' The cheques of this batch are taken before My List is cleared, which empties Lista_Selecionados.
+            Dim Cheques_Baixados As New ObservableCollection(Of S9_Classe_Dados.IFinanceiro_Contas)(Me.Controlador.Lista_Selecionados)
             Me.Controlador.Minha_Lista.Clear()
 
             '-----------------------------------------------------------------------------------------------------------------------------------------------------------
             ' Remove as contas que estavam na minha lista da lista filtrada.
             '-----------------------------------------------------------------------------------------------------------------------------------------------------------
-            JaltaRio_Funcoes.Observable.RemoveRange(Me.Controlador.Lista_Filtrada, Me.Controlador.Lista_Selecionados)
+            JaltaRio_Funcoes.Observable.RemoveRange(Me.Controlador.Lista_Filtrada, Cheques_Baixados)
             '-----------------------------------------------------------------------------------------------------------------------------------------------------------
             ' Remove as contas que estavam na minha lista da lista filtrada.
             '-----------------------------------------------------------------------------------------------------------------------------------------------------------
 
-            Dim Cheques_Baixados As New ObservableCollection(Of S9_Classe_Dados.IFinanceiro_Contas)(Me.Controlador.Lista_Selecionados)
             S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(Me._Tela_Desconto)
             ' The print prompt runs only after the 300 ms hide has finished. The snapshot keeps
             ' the cheques it reports on even if the selection changes in the meantime.

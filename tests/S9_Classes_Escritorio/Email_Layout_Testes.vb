@@ -13,8 +13,28 @@ Public Class Email_Layout_Testes
 
         Assert.Equal("Tela", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Classe_Configuracoes_Email_Layout.Validar(New Configuracoes_Email_Layout With {.Nome_Configuracao = "Padrão", .Assunto = "Pedido"})).Nome_Campo)
         Assert.Equal("Nome", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Classe_Configuracoes_Email_Layout.Validar(New Configuracoes_Email_Layout With {.Codigo_Configuracao = Codigo, .Nome_Configuracao = " ", .Assunto = "Pedido"})).Nome_Campo)
-        Assert.Equal("Assunto", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Classe_Configuracoes_Email_Layout.Validar(New Configuracoes_Email_Layout With {.Codigo_Configuracao = Codigo, .Nome_Configuracao = "Padrão"})).Nome_Campo)
+        Assert.Equal("Assunto", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Classe_Configuracoes_Email_Layout.Validar(New Configuracoes_Email_Layout With {.Ordem = 4, .Codigo_Configuracao = Codigo, .Nome_Configuracao = "Padrão"})).Nome_Campo)
         Classe_Configuracoes_Email_Layout.Validar(New Configuracoes_Email_Layout With {.Codigo_Configuracao = Codigo, .Nome_Configuracao = "Padrão", .Assunto = "Pedido"})
+    End Sub
+
+    ''' <summary>
+    ''' The '+' panel writes the new layout with its name alone; its subject is typed after, on the layouts screen, whose
+    ''' Gravar asks for it.
+    ''' </summary>
+    <Fact>
+    Public Sub Layout_Novo_E_Gravado_Pelo_Nome_E_Recebe_O_Assunto_Depois()
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Layouts As New Classe_Configuracoes_Email_Layout
+                Layouts.Nova_Linha(Enumerador.Tipo_Tela_Email.DAV_OS)
+                Layouts.Linha.Nome_Configuracao = "Orçamento"
+                Layouts.Gravar_Linha(True, False)
+                Assert.Equal("Assunto", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Layouts.Gravar_Linha(True)).Nome_Campo)
+                Layouts.Linha.Assunto = "Seu orçamento"
+                Layouts.Gravar_Linha(True)
+            End Sub)
+        Assert.Equal("Orçamento", Servidor.Inserida("Configuracoes_Email_Layout")("Nome_Configuracao"))
+        Assert.Contains("Seu orçamento", Servidor.Atualizada("Configuracoes_Email_Layout").Values)
     End Sub
 
 End Class

@@ -9,8 +9,10 @@ Imports S9_Excecao.Excecoes.Validacao
 Public Class Classe_Compromissos_Agrupamento
     Inherits S9Classe_Dados(Of Compromissos_Agrupamento)
 
+    ''' <summary>Starts on a new grouping (Adicionar opens the screen on it; Acha1_Agrupamento reads one to edit).</summary>
     Public Sub New()
         MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+        Nova_Linha()
     End Sub
 
     ''' <summary>The members of the grouping being edited.</summary>

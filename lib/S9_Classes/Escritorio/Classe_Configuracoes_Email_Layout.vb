@@ -111,11 +111,14 @@ Public Class Classe_Configuracoes_Email_Layout
         Return Contexto_Lista.Set(Of Configuracoes_Email_Layout)().Any(Function(L) L.Codigo_Configuracao = Codigo AndAlso L.Configuracao_Padrao AndAlso L.Ordem <> Ordem)
     End Function
 
-    ''' <summary>The layout needs its kind, a name no other layout of the kind has and a subject.</summary>
+    ''' <summary>
+    ''' The layout needs its kind, a name no other layout of the kind has and, once written, a subject: the new layout's
+    ''' panel (UC_Configuracao_Layout_Novo) writes it with its name, and the subject is typed after, on the layouts screen.
+    ''' </summary>
     Public Shared Sub Validar(Layout As Configuracoes_Email_Layout)
         If String.IsNullOrWhiteSpace(Layout.Codigo_Configuracao) Then Throw New Campo_Obrigatorio_Branco("Tela", "O campo 'Tela' deve ser preenchido.")
         If String.IsNullOrWhiteSpace(Layout.Nome_Configuracao) Then Throw New Campo_Obrigatorio_Branco("Nome", "O campo 'Nome' deve ser preenchido.")
-        If String.IsNullOrWhiteSpace(Layout.Assunto) Then Throw New Campo_Obrigatorio_Branco("Assunto", "O campo 'Assunto' deve ser preenchido.")
+        If Layout.Ordem <> 0 AndAlso String.IsNullOrWhiteSpace(Layout.Assunto) Then Throw New Campo_Obrigatorio_Branco("Assunto", "O campo 'Assunto' deve ser preenchido.")
     End Sub
 
     ''' <summary>
