@@ -77,6 +77,9 @@ Partial Public Class BuscaCobrancaAgrupada
         ' the XAML resolve against the controller.
         DataContext = Controlador_Busca_Cobranca
 
+        ' The ways the value typed is compared with the accounts' (Filtro.Valor_Opcao).
+        Valor_Opcoes.Tipo_Enum = GetType(Classe_Financeiro_Busca_Lancamentos_Bancarios.Opcoes_Valor)
+
     End Sub
 
 #End Region

@@ -54,7 +54,7 @@ Public Class Tela_Busca_Cobranca_Pendencias
         _COntrolador = New Classe_Cobranca_Manutencao()
         Controlador.Configurar_Filtro_Padrao(Tipo_Busca)
         Select Case Tipo_Busca
-            Case Enum_Tipo_Busca_Cobranca.Cobrancas_Sem_Resultado
+            Case Enum_Tipo_Busca_Cobranca.Cobrancas_Sem_Resultado, Enum_Tipo_Busca_Cobranca.Pendencia_Pago
                 Controlador.Filtro.Tipo_Busca_Pendencia = True
                 Coluna_Nome_protesto.Visibility = Windows.Visibility.Collapsed
                 Coluna_Data_Protestado.Visibility = Windows.Visibility.Collapsed
@@ -62,7 +62,7 @@ Public Class Tela_Busca_Cobranca_Pendencias
                 Coluna_Data_Recebimento.Visibility = Windows.Visibility.Collapsed
                 Coluna_Valor_Recebido.Visibility = Windows.Visibility.Collapsed
                 Coluna_Dias_Recebido.Visibility = Windows.Visibility.Collapsed
-            Case Enum_Tipo_Busca_Cobranca.Protestos_Nao_Recebidos_No_Prazo
+            Case Enum_Tipo_Busca_Cobranca.Protestos_Nao_Recebidos_No_Prazo, Enum_Tipo_Busca_Cobranca.Incluir_Protesto
                 Controlador.Filtro.Tipo_Busca_Protesto_Nao_Recebido = True
                 Coluna_Atualizado.Visibility = Windows.Visibility.Collapsed
                 Coluna_Data_Recebimento.Visibility = Windows.Visibility.Collapsed
@@ -70,7 +70,7 @@ Public Class Tela_Busca_Cobranca_Pendencias
                 Coluna_Dias_Recebido.Visibility = Windows.Visibility.Collapsed
 
                 Cab_Nome.Text = "Cobrança - Protestos não Recebidos"
-            Case Enum_Tipo_Busca_Cobranca.Titulos_A_Retirar_Protesto
+            Case Enum_Tipo_Busca_Cobranca.Titulos_A_Retirar_Protesto, Enum_Tipo_Busca_Cobranca.Retirar_Protesto
                 Controlador.Filtro.Tipo_Busca_Titulos_Retirar_Protesto = True
                 Coluna_Atualizado.Visibility = Windows.Visibility.Collapsed
                 Coluna_Vencimento.Visibility = Windows.Visibility.Collapsed

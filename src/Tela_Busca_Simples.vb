@@ -792,11 +792,11 @@ Public Class Tela_Busca_Simples(Of Tipo_Contexto As S9DbContext, Entidade As {Ne
     Private Sub ListBox_Busca_SelectionChanged(d As DependencyObject, e As Controls.SelectionChangedEventArgs) Handles ListBox_Busca.SelectionChanged
         B_Editar_Busca.IsEnabled = ListBox_Busca.SelectedItems.Count > 0
 
-        If Grid_UserControl_Adicional.Children.Count = 0 Then Exit Sub
-
         'Evento gerado para ser capturado por nos pelo componente de conteúdo adicional que necessita
         'realizar atualizações quando a listbox for atualizada
-        Grid_UserControl_Adicional.Children(0).RaiseEvent(e)
+        For Each Painel In {_UserControl_Adicional, _UserControl_Conteudo_Adicional}
+            If Painel IsNot Nothing Then Painel.RaiseEvent(e)
+        Next
     End Sub
 
     Private Sub ListBox_Recentes_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ListBox_Recentes.MouseDoubleClick

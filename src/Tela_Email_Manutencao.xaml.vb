@@ -33,7 +33,7 @@ Partial Public Class EmailMaintenanceScreen
     End Sub
     Public Sub New()
         InitializeComponent()
-        ' The XAML bindings Resultados and Pagina_Atual resolve against the controller.
+        ' The XAML bindings Lista and Pagina_Atual resolve against the controller.
         Me.DataContext = Me.Controlador
     End Sub
     Private Sub Tela_Email_Manutencao_KeyDown(sender As Object, e As Input.KeyEventArgs) Handles Me.KeyDown

@@ -134,7 +134,8 @@ Partial Public Class Tela_Informacoes_Exportacao
         Carregou = True
 
         _DChecker = New DirtyChecker
-        _DChecker.Container = Grid_Host
+        ' The pages' fields, which Grid_Host (the buttons) does not hold.
+        _DChecker.Container = Grid_Conteudo
         _DChecker.Start()
 
         _Local_Original = _Controlador_Movimento.Linha.Local_Exportacao

@@ -137,7 +137,9 @@ Partial Public Class Tela_NFe_Complementar
 
     Private Sub Slider_Passos_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles Slider_Passos.SelectionChanged
         ' Totals are recalculated on every step change, so the totals step reflects edits made on
-        ' the other steps.
+        ' the other steps (the freight and expenses typed per item summed first).
+        Controlador.Calcula_Frete_Valor_Somado(Controlador.Totalizador_Exportacao)
+        Controlador.Calcula_Despesa_Acessoria_Somada(Controlador.Totalizador_Exportacao)
         Controlador.Calcula_Campos_Totalizadores(Controlador.Totalizador_Exportacao)
 
     End Sub

@@ -37,8 +37,9 @@ Partial Public Class RelatedOperationsView
 		If TypeOf e.OriginalSource Is ListBox Then
 			Dim ListBoxAtual As ListBox = e.OriginalSource
 
-			' An empty Tag gives Nothing, which makes the load below exit without searching.
-			Dim Item As Classe_Imposto = ListBoxAtual.Tag
+			' The tax class the list carries in Tag, or the one chosen on it (the search's results); any other gives
+			' Nothing, which makes the load below exit without searching.
+			Dim Item As Classe_Imposto = TryCast(If(ListBoxAtual.Tag, ListBoxAtual.SelectedItem), Classe_Imposto)
 
 			Carrega_Operacoes_Menu_Lateral(Tela_Pai.Controlador, ListBoxAtual, Item)
 		End If

@@ -36,7 +36,11 @@ Public Class Campos_Ligados_Testes
     ''' payment cheques panels, the to-do, the NFS-e batch, the settings panels, the e-mail layouts, the referenced documents,
     ''' the initial stock, the stock count, the price table's payment plan, the export details, the quick product search, the
     ''' agenda's contacts, the serial count, the documents summary, an employee's history, the NF-e query's key, the exit
-    ''' settings' default note model and presence, the employees to group or copy appointments to, and others.
+    ''' settings' default note model and presence, the employees to group or copy appointments to, the entry settings'
+    ''' defaults, a sale's export information, a complementary note's other values, the grouped and pending collection
+    ''' searches, the purchase orders' settings, the sent e-mails, a tax class's related operations, the receipt of several
+    ''' accounts, the sales goals, message folders, bank slips, delivery address, my list, fiscal document popups and a
+    ''' carrier's authorised document, and others.
     ''' </summary>
     <Fact>
     Public Sub Controles_Ligados_A_Membros_Do_Controlador()
@@ -78,7 +82,40 @@ Public Class Campos_Ligados_Testes
         Ligados("UC_Movimento_Troca_Presencial", GetType(Object), "", "ComboBox_Valor_Presencial_Troca")
         Ligados("Tela_Movimento_Ordem_Servico_Buscas", GetType(Classe_Saida_Tela_Ordem_Servico_Lancamento), "", "DataGrid_Resultados")
         Ligados("Tela_Varias_Grades", GetType(Classe_Importacao_Xml_Grades), "", "Buscar_Cor", "Buscar_Cor_Nome", "Lista_Combinacao")
+        Ligados("Tela_Meta_Vendas", GetType(Classe_Meta_Vendas), "Controlador.", "Descricao")
+        Ligados("Tela_Pastas", GetType(Classe_Funcionarios_Pastas_Mensagens), "", "Nome", "ListBox_Pastas")
+        Ligados("UC_Escritorio_Mensagem_Configuracao_Pastas", GetType(Classe_Mensagens), "", "Nome_PastaTextBox", "ListBox_Pastas")
+        Ligados("UC_Contas_Bancarias_Boleto", GetType(Classe_Contas_Bancarias), "", "Cliente_Gera_Boleto", "Combo_Layout", "Filial_Busca", "Nosso_Numero", "Carteira",
+                "Codigo_Beneficiario", "Especie_Doc", "Local_Pgto", "Texto_Demonstrativo", "Texto_Instrucao")
+        Ligados("UC_Endereco_Entrega", GetType(Object), "", "Combo_Endereco", "Text_CEP", "Text_Endereco", "Text_Numero", "Text_Comp_Endereco", "Text_Bairro", "Text_Cidade", "Estado")
+        Ligados("UC_Minha_Lista_v2", GetType(Classe_Minha_Lista(Of S9_Classe_Dados.Financeiro_Contas, S9_Classe_Dados.IFinanceiro_Contas, Classe_Financeiro_Contas_Manutencao_Cartao_Lote_v2)), "",
+                "DataGrid_Minha_Lista", "Total_Quantidade", "Valor_Total")
+        For Each Popup In {"CF", "NM2", "Outros", "NFe", "NFCe"}
+            Ligados("UC_Movimento_Popup_" & Popup, GetType(S9_Classe_Dados.Movimento_Documentos_Fiscais), "Documento_Fiscal.", "TextBox_Modelo", "TextBox_Serie", "TextBox_Numero")
+        Next
+        Ligados("UC_Movimento_Popup_CFe_SAT", GetType(S9_Classe_Dados.Movimento_Documentos_Fiscais), "", "TextBox_Modelo", "TextBox_Serie", "TextBox_Numero", "Chave_Acesso", "Protocolo_Autorizacao")
+        Ligados("UC_Transportadora_NFe_Novo_Doc", GetType(Classe_Frete_Transportadora), "", "Nome", "Tipo", "CPF", "CNPJ")
+        Ligados("UC_Entradas_Configuracoes_Padroes", GetType(Classe_Configuracoes_Tela_Entrada), "", "Exige_Operacao_Padrao", "Operacao_Busca", "Operacao_Permite_Alterar",
+                "Combo_Modelo_Nota", "Modelo_Nota_Permite_Alterar", "ComboBox_Valor_Presencial", "Presencial_Permite_Alterar", "Fornecedor_Busca", "Fornecedor_Permite_Alterar",
+                "Caixa_Busca", "Caixa_Permite_Alterar", "Tabela_Preco", "Tabela_Permite_Alterar", "Plano3_Entrada_Padrao", "Plano3_Entrada_Frete_Padrao")
+        Ligados("UC_Informacoes_Exportacao_Geral", GetType(Classe_Movimento), "", "Local_Despacho", "Local", "Estado")
+        Ligados("UC_NFe_Complementar_Detalhes_Outros", GetType(Movimento_Item), "", "Valor_DA", "Valor_Frete")
+        Ligados("Tela_Busca_Cobranca_Agrupado", GetType(Classe_Financeiro_Cobranca_Busca_Agrupada_v2), "", "Tipo_Cobranca", "Nota", "Cupom", "Valor_Opcoes", "Valor",
+                "Sequencia", "Mostrar_Avulsas", "Lista_Agrupada")
+        Ligados("Tela_Busca_Cobranca_Pendencias", GetType(Classe_Cobranca_Manutencao), "", "Protestado_Inicio", "Protestado_Ate", "DataGrid_Resultados")
+        Ligados("UC_Encomenda_Pedido_Compra_Configuracoes", GetType(Classe_Movimento_Encomendas_Pedido_Compra), "", "Operacao", "Tabelas_Preco")
+        Ligados("Tela_Email_Manutencao", GetType(Classe_Emails_Enviados), "", "DataGrid_Emails")
+        Ligados("UC_Classes_Impostos_Busca_Operacoes_Relacionadas", GetType(Classe_Classe_Imposto_Operacao), "Controlador_Operacoes.", "Lista_Operacoes")
+        Ligados("Tela_Financeiro_Recibo_Varias_Contas", GetType(Classe_Financeiro_Recibos_Varias_Contas), "", "Filial_Busca", "Filial_Nome", "Cliente_Busca", "Cliente_Nome")
     End Sub
+
+    ''' <summary>
+    ''' Bindings left naming members nothing has, as nothing reads what they would hold, by screen: the receipt's "Incluir contas
+    ''' pendentes" and its print buttons' lock, the bank account's slip configuration, bank use and extra field.
+    ''' </summary>
+    Private Shared ReadOnly Sem_Leitor As New Dictionary(Of String, String()) From {
+        {"Tela_Financeiro_Recibo_Varias_Contas", {"Incluir_Documentos_Sem_Previsao", "Bloquear_Botoes_Imprimir"}},
+        {"UC_Contas_Bancarias_Boleto", {"Detalhe_Selecionado.Detalhe_Conta_Bancaria_Boleto", "Detalhe_Selecionado.Campo8", "Detalhe_Selecionado.Campo10"}}}
 
     ''' <summary>
     ''' The receipt cheques panel's interval unit list shows each unit by the member its DisplayMemberPath names and gives
@@ -94,6 +131,38 @@ Public Class Campos_Ligados_Testes
         Assert.Equal(Unidade_Medida_Intervalo.Meses, Cheques.Tipo_Intervalo)
     End Sub
 
+    ''' <summary>
+    ''' The entry settings' defaults: every setting ticked on its panel (where its check boxes bind) and the NF-e chosen as the
+    ''' note model (by the value its list gives) are written, read back ticked by the settings the entry screen reads, and give
+    ''' a new entry that model.
+    ''' </summary>
+    <Fact>
+    Public Sub Configuracoes_Da_Entrada_Marcadas_Voltam_Marcadas_Na_Entrada()
+        Const Painel = "UC_Entradas_Configuracoes_Padroes"
+        Dim Marcadas = XElement.Parse(Fonte(Painel & ".xaml")).Descendants().Where(Function(E) E.Name.LocalName = "JaltaRioCheckBox" AndAlso E.Attribute("IsChecked") IsNot Nothing).
+            Select(Function(E) Caminho_Da_Ligacao(CStr(E.Attribute("IsChecked")))).ToList()
+        Dim NFe = S9_Ambiente.Enumerador.Listas.Movimento.Lista_Tipo_Modelo_Nota.Single(Function(M) M.Nome = "NF-e Modelo 55")
+        Dim Gravacao = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Configuracoes As New Classe_Configuracoes_Tela_Entrada
+                Marcadas.ForEach(Sub(Campo) Escrever(Configuracoes, Campo, True))
+                Escrever(Configuracoes, Caminho(Painel, "Combo_Modelo_Nota", "SelectedValue"), Ler(NFe, Caminho(Painel, "Combo_Modelo_Nota", "SelectedValuePath")))
+                Configuracoes.Gravar()
+            End Sub)
+        Dim Gravadas = Enumerable.Range(0, Gravacao.Comandos.Count).Where(Function(I) Gravacao.Comandos(I).StartsWith("INSERT [dbo].[Configuracoes_Filtros]")).Select(Function(I) Gravacao.Valores(I)).
+            Select(Function(V) New S9_Classe_Dados.Configuracoes_Filtros With {.Ordem = CInt(V("Ordem")), .Filial = CInt(V("Filial")), .Usuario = CInt(V("Usuario")), .Tela = CStr(V("Tela")), .Campo = CStr(V("Campo")), .Valor = CStr(V("Valor"))}).ToList()
+        Assert.Equal(Marcadas.Count + 1, Gravadas.Count)
+
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Entrada As New Classe_Movimento_Entrada_Tela_Entrada
+                Assert.All(Marcadas, Sub(Campo) Assert.True(CBool(Ler(Entrada.Configuracoes_Movimento, Campo)), Campo))
+                Entrada.Linha = New S9_Classe_Dados.Movimento
+                Entrada.Atualiza_Modelo_Nota()
+                Assert.Equal("55", Entrada.Linha.Modelo_Nota)
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Configuracoes_Filtros", Gravadas}})
+    End Sub
+
     ''' <summary>The split of an XML item over sizes lists the sizes of the colour chosen by their names, each standing for its grade.</summary>
     <Fact>
     Public Sub Tamanhos_Da_Cor_Sao_Listados_Pelo_Nome()
@@ -106,25 +175,71 @@ Public Class Campos_Ligados_Testes
 
     Private Shared ReadOnly X As XNamespace = "http://schemas.microsoft.com/winfx/2006/xaml"
 
-    ''' <summary>Checks the screen Arquivo whose DataContext is a Tipo (Raiz: the root's path to it for bindings by ElementName).</summary>
+    ''' <summary>
+    ''' Checks the screen Arquivo whose DataContext is a Tipo, or leads to one by the path Raiz: a binding whose path starts with
+    ''' Raiz, on the DataContext or by ElementName on the root, is read from Tipo after it. A binding's path is read wherever it
+    ''' stands in the braces.
+    ''' </summary>
     Private Shared Sub Ligados(Arquivo As String, Tipo As Type, Raiz As String, ParamArray Controles As String())
         Dim Tela = XElement.Parse(Fonte(Arquivo & ".xaml"))
-        Dim Nome As Func(Of XElement, String) = Function(E) If(CStr(E.Attribute(X + "Name")), CStr(E.Attribute("Name")))
         For Each Controle In Controles
             Assert.True(Tela.Descendants().Single(Function(E) Nome(E) = Controle).Attributes().Any(Function(A) A.Value.StartsWith("{Binding ")), Arquivo & ": " & Controle)
         Next
-        For Each Valor In Elementos(Tela).SelectMany(Function(E) E.Attributes()).Select(Function(A) A.Value).Where(Function(V) V.StartsWith("{Binding "))
-            Dim Caminho = Regex.Match(Valor, "^\{Binding (?:Path=)?([\w.]+)[,}]").Groups(1).Value
+        Dim Deixados = If(Sem_Leitor.ContainsKey(Arquivo), Sem_Leitor(Arquivo), New String() {})
+        ' An element given its own DataContext is read for that binding only.
+        For Each Valor In Elementos(Tela, Controles).SelectMany(Function(E) E.Attributes().Where(Function(A) E Is Tela OrElse E.Attribute("DataContext") Is Nothing OrElse A.Name = "DataContext")).
+                                                  Select(Function(A) A.Value).Where(Function(V) V.StartsWith("{Binding "))
+            Dim Caminho = Caminho_Da_Ligacao(Valor)
             Dim Elemento = Regex.Match(Valor, "ElementName=(\w+)").Groups(1).Value
-            If Valor.Contains("Source") OrElse (Elemento <> "" AndAlso (Elemento <> Nome(Tela) OrElse Raiz = "" OrElse Not Caminho.StartsWith(Raiz))) Then Continue For
+            If Valor.Contains("Source") OrElse Deixados.Contains(Caminho) OrElse (Elemento <> "" AndAlso (Elemento <> Nome(Tela) OrElse Raiz = "" OrElse Not Caminho.StartsWith(Raiz))) Then Continue For
             Dim Atual = Tipo
-            For Each Parte In Caminho.Substring(If(Elemento = "", 0, Raiz.Length)).Split("."c).Where(Function(P) P <> "")
+            For Each Parte In Caminho.Substring(If(Raiz <> "" AndAlso Caminho.StartsWith(Raiz), Raiz.Length, 0)).Split("."c).Where(Function(P) P <> "")
                 If Atual Is GetType(Object) Then Exit For
                 Atual = Tipo_Do_Membro(Atual, Parte)
                 Assert.True(Atual IsNot Nothing, Arquivo & ": não há " & Parte & " em " & Valor)
             Next
         Next
     End Sub
+
+    Private Shared Function Nome(Elemento As XElement) As String
+        Return If(CStr(Elemento.Attribute(X + "Name")), CStr(Elemento.Attribute("Name")))
+    End Function
+
+    ''' <summary>The path of a binding ("{Binding Caminho, ...}" or "{Binding ..., Path=Caminho}"; "" when none).</summary>
+    Private Shared Function Caminho_Da_Ligacao(Valor As String) As String
+        Dim Achado = Regex.Match(If(Valor, ""), "^\{Binding (?:Path=)?([\w.]+)\s*[,}]|[{,]\s*Path=([\w.]+)")
+        Return Achado.Groups(1).Value & Achado.Groups(2).Value
+    End Function
+
+    ''' <summary>The path the attribute Atributo of the control Controle of the screen Arquivo binds (its value when not a binding).</summary>
+    Friend Shared Function Caminho(Arquivo As String, Controle As String, Atributo As String) As String
+        Dim Valor = CStr(XElement.Parse(Fonte(Arquivo & ".xaml")).Descendants().Single(Function(E) Nome(E) = Controle).Attribute(Atributo))
+        Return If(Valor.StartsWith("{Binding "), Caminho_Da_Ligacao(Valor), Valor)
+    End Function
+
+    ''' <summary>What the path Caminho reads from Objeto, as a binding does.</summary>
+    Friend Shared Function Ler(Objeto As Object, Caminho As String) As Object
+        Return Caminho.Split("."c).Where(Function(P) P <> "").Aggregate(Objeto, Function(Dono, Parte) Propriedade(Dono, Parte).GetValue(Dono))
+    End Function
+
+    ''' <summary>Writes Valor where the path Caminho leads from Objeto, as a binding does (converted to the member's type).</summary>
+    Friend Shared Sub Escrever(Objeto As Object, Caminho As String, Valor As Object)
+        Dim Partes = Caminho.Split("."c)
+        Dim Dono = Ler(Objeto, String.Join(".", Partes.Take(Partes.Length - 1)))
+        Dim Membro = Propriedade(Dono, Partes.Last())
+        Dim Tipo = If(Nullable.GetUnderlyingType(Membro.PropertyType), Membro.PropertyType)
+        Membro.SetValue(Dono, If(Tipo.IsEnum, [Enum].ToObject(Tipo, Valor), Convert.ChangeType(Valor, Tipo, Globalization.CultureInfo.InvariantCulture)))
+    End Sub
+
+    ''' <summary>The property Nome of Dono, found by the declarations Tipo_Do_Membro reads (a generic one by its definition).</summary>
+    Private Shared Function Propriedade(Dono As Object, Nome As String) As Reflection.PropertyInfo
+        Const Declaradas = Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.DeclaredOnly
+        Dim Tipo = Dono.GetType()
+        While (If(Tipo.IsConstructedGenericType, Tipo.GetGenericTypeDefinition(), Tipo)).GetProperty(Nome, Declaradas) Is Nothing
+            Tipo = Tipo.BaseType
+        End While
+        Return Tipo.GetProperty(Nome, Declaradas)
+    End Function
 
     ''' <summary>
     ''' The type of the property Nome of Tipo or of a type it inherits (Nothing: none), each read on its own declaration (a generic
@@ -138,12 +253,16 @@ Public Class Campos_Ligados_Testes
         Return If(Membro.PropertyType.ContainsGenericParameters, GetType(Object), Membro.PropertyType)
     End Function
 
-    ''' <summary>The element and those under it on its DataContext: not in templates, columns, styles or resources, nor under an element given its own.</summary>
-    Private Shared Iterator Function Elementos(Elemento As XElement) As IEnumerable(Of XElement)
+    ''' <summary>
+    ''' The element and those under it on its DataContext: not in templates, columns (Coluna), styles or resources, nor under an element
+    ''' given its own, nor hidden by the markup (Collapsed) unless among the controls Listados.
+    ''' </summary>
+    Private Shared Iterator Function Elementos(Elemento As XElement, Listados As String()) As IEnumerable(Of XElement)
+        If Elemento.Parent IsNot Nothing AndAlso CStr(Elemento.Attribute("Visibility")) = "Collapsed" AndAlso Not Listados.Contains(Nome(Elemento)) Then Return
         Yield Elemento
         If Elemento.Parent IsNot Nothing AndAlso Elemento.Attribute("DataContext") IsNot Nothing Then Return
-        For Each Filho In Elemento.Elements().Where(Function(F) Not Regex.IsMatch(F.Name.LocalName, "(Template|Columns?|Style|Resources|Triggers)$"))
-            For Each Neto In Elementos(Filho)
+        For Each Filho In Elemento.Elements().Where(Function(F) Not Regex.IsMatch(F.Name.LocalName, "(Template|Columns?|Style|Resources|Triggers)$|Coluna"))
+            For Each Neto In Elementos(Filho, Listados)
                 Yield Neto
             Next
         Next

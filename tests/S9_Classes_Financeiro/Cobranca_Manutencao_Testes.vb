@@ -18,4 +18,22 @@ Public Class Cobranca_Manutencao_Testes
         Assert.Equal(New Date?(#2/1/2026#), Cobranca.Resumo.Vencimento_Mais_Antigo)
     End Sub
 
+    ''' <summary>
+    ''' The grouped collection search with a note number typed (where the screen binds it) reads only the steps of the accounts
+    ''' made by the settlement of a movement with a note of that number.
+    ''' </summary>
+    <Fact>
+    Public Sub Cobranca_Agrupada_Filtra_Pelo_Numero_Da_Nota()
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Busca As New Classe_Financeiro_Cobranca_Busca_Agrupada_v2
+                Campos_Ligados_Testes.Escrever(Busca, Campos_Ligados_Testes.Caminho("Tela_Busca_Cobranca_Agrupado", "Nota", "Text"), "4567")
+                Busca.Buscar_Informacoes().Wait()
+            End Sub)
+        Dim Consulta = Servidor.Comandos.FindIndex(Function(C) C.Contains("FROM [dbo].[View_Financeiro_Cobranca_Passos]"))
+        Assert.Contains("[dbo].[Movimento_Documentos_Fiscais]", Servidor.Comandos(Consulta))
+        Assert.Contains("[dbo].[Financeiro_Formas_Recebimento_Pagamento_v2]", Servidor.Comandos(Consulta))
+        Assert.Contains("4567", Servidor.Valores(Consulta).Values)
+    End Sub
+
 End Class

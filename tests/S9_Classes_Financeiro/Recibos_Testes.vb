@@ -88,4 +88,27 @@ Public Class Recibos_Testes
         Assert.Equal({"150 Editado 150", "199 Editado 199"}, Lidos)
     End Sub
 
+    ''' <summary>
+    ''' The receipt of several accounts shows, where its boxes bind, the code and name of the branch it starts with and of the
+    ''' customer chosen in its search (as the screen hands it over).
+    ''' </summary>
+    <Fact>
+    Public Sub Recibo_De_Varias_Contas_Mostra_A_Filial_E_O_Cliente_Escolhidos()
+        Const Tela = "Tela_Financeiro_Recibo_Varias_Contas"
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                S9_Ambiente.Ambiente.Filial_Atual.Instancia = New Filiais With {.Ordem = 3, .Codigo = "3", .Nome = "Matriz"}
+                Dim Recibo As New Classe_Financeiro_Recibos_Varias_Contas
+                With Recibo.Detalhe_Cliente
+                    .Desabilita_Buscas = True
+                    .Valor_Salvar = 8
+                    .Valor_Chave = "C8"
+                    .Valor_Detalhe = "Cliente Oito"
+                    .Desabilita_Buscas = False
+                End With
+                Assert.Equal({"3", "Matriz", "C8", "Cliente Oito"},
+                             {"Filial_Busca", "Filial_Nome", "Cliente_Busca", "Cliente_Nome"}.Select(Function(C) CStr(Campos_Ligados_Testes.Ler(Recibo, Campos_Ligados_Testes.Caminho(Tela, C, "Text")))))
+            End Sub)
+    End Sub
+
 End Class

@@ -110,4 +110,21 @@ Public Class Classe_Imposto_Testes
                      Controlador.Controlador_Combo_View_Classe_Imposto_CSOSN.Fornecedor_de_Dados.Select(Function(F) F.Codigo))
     End Sub
 
+    ''' <summary>
+    ''' The related operations panel of the tax classes search lists, where its list binds, the operations of the class chosen
+    ''' as its code-behind searches them (into the panel's own Controlador_Operacoes).
+    ''' </summary>
+    <Fact>
+    Public Sub Operacoes_Relacionadas_Da_Classe_Sao_Listadas()
+        Dim Operacoes = {New View_Classe_Imposto_Operacao With {.Ordem = 1, .Ordem_Classe_Imposto = 5}, New View_Classe_Imposto_Operacao With {.Ordem = 2, .Ordem_Classe_Imposto = 5}}
+        Dim Listadas As IList = Nothing
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Painel = New With {.Controlador_Operacoes = New Classe_Classe_Imposto_Operacao}
+                Painel.Controlador_Operacoes.Pesquisar(5, True)
+                Listadas = CType(Campos_Ligados_Testes.Ler(Painel, Campos_Ligados_Testes.Caminho("UC_Classes_Impostos_Busca_Operacoes_Relacionadas", "Lista_Operacoes", "ItemsSource")), IList)
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"View_Classe_Imposto_Operacao", Operacoes}})
+        Assert.Equal({1, 2}, Listadas.Cast(Of View_Classe_Imposto_Operacao)().Select(Function(O) O.Ordem))
+    End Sub
+
 End Class

@@ -86,4 +86,26 @@ Public Class Hub_Fiscal_Testes
         Assert.Single(Relatorio.Lista_Operacoes_Selecionadas)
     End Sub
 
+    ''' <summary>
+    ''' A complementary note of freight 10 and accessory expenses 5, typed on its items where its other values panel binds
+    ''' them, is written with them in its totals, and may then be sent.
+    ''' </summary>
+    <Fact>
+    Public Sub Nota_Complementar_De_Frete_E_Despesas_Os_Totaliza()
+        Const Painel = "UC_NFe_Complementar_Detalhes_Outros"
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Complementar As New Classe_Movimento_NFe_Complementar(Tipos_Operacao.Saida)
+                Complementar.Nova_Linha()
+                Complementar.Iniciar_Movimentacao_Nota_Complementar(Origem_Com_Itens())
+                Dim Itens = Complementar.Controlador_Itens.Lista_Sem_Excluidos
+                Campos_Ligados_Testes.Escrever(Itens(0), Campos_Ligados_Testes.Caminho(Painel, "Valor_Frete", "Valor"), 10D)
+                Campos_Ligados_Testes.Escrever(Itens(1), Campos_Ligados_Testes.Caminho(Painel, "Valor_DA", "Valor"), 5D)
+                Call New Movimento_NFe_Complementar_DAL().Gravar(Complementar)
+                Complementar.Validar_Enviar_Nota_Complementar()
+            End Sub)
+        Dim Nota = Servidor.Inserida("Movimento")
+        Assert.Equal({10D, 5D, 15D}, {Nota("Frete_Valor_Somado"), Nota("Despesa_Acessoria"), Nota("Preco_Final_Somado")}.Select(Function(V) CDec(V)))
+    End Sub
+
 End Class

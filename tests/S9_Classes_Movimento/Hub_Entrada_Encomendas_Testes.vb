@@ -30,4 +30,33 @@ Public Class Hub_Entrada_Encomendas_Testes
         Assert.Equal("Pedido", Assert.Throws(Of Campo_Incorreto)(Sub() Controlador.Abrir_Relatorio_Pedidos_Gerados()).Nome_Campo)
     End Sub
 
+    ''' <summary>
+    ''' The price table chosen in the purchase orders' settings (by the value its list gives) is the one the purchase order
+    ''' generated from an order takes its item's price from, and the operation whose code is typed beside it is kept as the
+    ''' purchase order's.
+    ''' </summary>
+    <Fact>
+    Public Sub Pedido_De_Compra_Gerado_Leva_A_Tabela_De_Preco_Escolhida()
+        Const Painel = "UC_Encomenda_Pedido_Compra_Configuracoes"
+        Dim Atacado As New Tabelas_Preco With {.Ordem = 4, .Nome = "Atacado"}
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {
+            {"Encomendas", {New Encomendas With {.Ordem = 1, .Ordem_Fornecedor = 9, .Ordem_Filial = 3, .Ordem_Prod_Serv = 5, .Quantidade = 2D}}},
+            {"Prod_Serv", {New Prod_Serv With {.Ordem = 5, .Codigo = "P5", .Nome = "Produto", .Tipo = "P"}}},
+            {"Prod_Serv_Precos", {New Prod_Serv_Precos With {.Ordem_Prod_Serv = 5, .Ordem_Tabela_Preco = 4, .Preco = 7.5D}}},
+            {"Operacoes", {New Operacoes With {.Ordem = 6, .Codigo = "OP", .Nome = "Pedido de compra"}}}}
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Compra As New Classe_Movimento_Encomendas_Pedido_Compra
+                Campos_Ligados_Testes.Escrever(Compra, Campos_Ligados_Testes.Caminho(Painel, "Tabelas_Preco", "SelectedValue"),
+                                               Campos_Ligados_Testes.Ler(Atacado, Campos_Ligados_Testes.Caminho(Painel, "Tabelas_Preco", "SelectedValuePath")))
+                Campos_Ligados_Testes.Escrever(Campos_Ligados_Testes.Ler(Compra, Campos_Ligados_Testes.Caminho(Painel, "Operacao", "DataContext")), Campos_Ligados_Testes.Caminho(Painel, "Operacao", "Text"), "OP")
+                Compra.Controlador_Configuracoes.Salvar_Configuracoes(True)
+                Compra.Gera_Pedidos_Compra(Nothing, New List(Of View_Encomendas) From {New View_Encomendas With {.Ordem = 1}}).Wait()
+            End Sub, Linhas)
+        Assert.Equal(6, CInt(Servidor.Inserida("View_Movimento_Pesquisa")("Ordem_Operacao")))
+        Dim Item = Servidor.Inserida("View_Movimento_Prod_Serv")
+        Assert.Equal(4, CInt(Item("Ordem_Tabela_Preco")))
+        Assert.Equal(7.5D, CDec(Item("Preco_Unitario")))
+    End Sub
+
 End Class

@@ -88,7 +88,7 @@ Public Class JaltaRioDatePicker
     Private Shared Sub Data_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
         Dim Campo As JaltaRioDatePicker = CType(d, JaltaRioDatePicker)
         Dim Nova As Date? = CType(e.NewValue, Date?)
-        For Each Outra As DependencyProperty In {Data_SelecionadaProperty, SelectedDateProperty, DataProperty, Data_Init_DateProperty, Data_Final_DateProperty, ValorProperty, DateTimeProperty}
+        For Each Outra As DependencyProperty In {Data_SelecionadaProperty, SelectedDateProperty, DataProperty, Data_Init_DateProperty, Data_Final_DateProperty, ValorProperty, DateTimeProperty, DateBindingProperty}
             If Outra IsNot e.Property AndAlso Not Nullable.Equals(CType(Campo.GetValue(Outra), Date?), Nova) Then Campo.SetCurrentValue(Outra, Nova)
         Next
         If e.Property IsNot Data_SelecionadaProperty Then Return
@@ -374,7 +374,7 @@ Public Class JaltaRioDatePicker
         End Set
     End Property
 
-    Public Shared ReadOnly DateBindingProperty As DependencyProperty = DependencyProperty.Register("DateBinding", GetType(Object), GetType(JaltaRioDatePicker))
+    Public Shared ReadOnly DateBindingProperty As DependencyProperty = DependencyProperty.Register("DateBinding", GetType(Object), GetType(JaltaRioDatePicker), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Data_Mudou))
     Public Property DateBinding As Object
         Get
             Return CType(GetValue(DateBindingProperty), Object)

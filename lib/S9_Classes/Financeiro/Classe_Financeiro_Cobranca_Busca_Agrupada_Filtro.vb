@@ -1,10 +1,12 @@
 Imports S9_Ambiente
+Imports S9_Ambiente.Enumerador.Financeiro
 Imports S9_Classe_Dados
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
 ''' The filters of the grouped collection search (BuscaCobrancaAgrupada): branch, customer, seller, due and issue
-''' periods, description, least value, whose collections (mine, of other users), and how many days late at most.
+''' periods, description, value, kind of account, the note, coupon and sequence of the movement the accounts came
+''' from, whose collections (mine, of other users), loose accounts, and how many days late at most.
 ''' Kept for the user by Gravar_Lista; Limpar_Propriedades goes back to no filter.
 ''' </summary>
 Public Class Classe_Financeiro_Cobranca_Busca_Agrupada_Filtro
@@ -99,7 +101,7 @@ Public Class Classe_Financeiro_Cobranca_Busca_Agrupada_Filtro
         End Set
     End Property
 
-    ''' <summary>The least value of the accounts (0: any).</summary>
+    ''' <summary>The value the accounts are compared with (by Valor_Opcao; 0: any).</summary>
     Public Property Valor As Decimal
         Get
             Return Ler(0D)
@@ -153,10 +155,78 @@ Public Class Classe_Financeiro_Cobranca_Busca_Agrupada_Filtro
         End Set
     End Property
 
+    ''' <summary>How the accounts' value is compared with Valor (at least Valor when never chosen).</summary>
+    Public Property Valor_Opcao As Classe_Financeiro_Busca_Lancamentos_Bancarios.Opcoes_Valor
+        Get
+            Return CType(Ler(CInt(Classe_Financeiro_Busca_Lancamentos_Bancarios.Opcoes_Valor.Maior_Ou_Igual)), Classe_Financeiro_Busca_Lancamentos_Bancarios.Opcoes_Valor)
+        End Get
+        Set(value As Classe_Financeiro_Busca_Lancamentos_Bancarios.Opcoes_Valor)
+            Gravar(CInt(value))
+            Envia_Propriedade_Alterada("Valor_Opcao")
+        End Set
+    End Property
+
+    ''' <summary>The kind of the accounts (Nothing: any).</summary>
+    Public Property Tipo_Cobranca As Tipos_Conta?
+        Get
+            Dim Codigo = Ler(-1)
+            Return If(Codigo < 0, Nothing, CType(Codigo, Tipos_Conta?))
+        End Get
+        Set(value As Tipos_Conta?)
+            Gravar(If(value.HasValue, CInt(value.Value), -1))
+            Envia_Propriedade_Alterada("Tipo_Cobranca")
+        End Set
+    End Property
+
+    ''' <summary>The number of the note of the movement the accounts came from ("": any).</summary>
+    Public Property Nota As String
+        Get
+            Return Ler("")
+        End Get
+        Set(value As String)
+            Gravar(If(value, ""))
+            Envia_Propriedade_Alterada("Nota")
+        End Set
+    End Property
+
+    ''' <summary>The number of the fiscal coupon of the movement the accounts came from ("": any).</summary>
+    Public Property Cupom As String
+        Get
+            Return Ler("")
+        End Get
+        Set(value As String)
+            Gravar(If(value, ""))
+            Envia_Propriedade_Alterada("Cupom")
+        End Set
+    End Property
+
+    ''' <summary>The sequence of the movement the accounts came from ("": any).</summary>
+    Public Property Sequencia As String
+        Get
+            Return Ler("")
+        End Get
+        Set(value As String)
+            Gravar(If(value, ""))
+            Envia_Propriedade_Alterada("Sequencia")
+        End Set
+    End Property
+
+    ''' <summary>The accounts launched on their own, not by the settlement of a movement.</summary>
+    Public Property Mostrar_Avulsas As Boolean
+        Get
+            Return Ler(True)
+        End Get
+        Set(value As Boolean)
+            Gravar(value)
+            Envia_Propriedade_Alterada("Mostrar_Avulsas")
+        End Set
+    End Property
+
     ''' <summary>Back to no filter.</summary>
     Public Sub Limpar_Propriedades()
         Venc_Inicio = Nothing : Venc_Ate = Nothing : Emissao_Inicio = Nothing : Emissao_Ate = Nothing
-        Descricao = "" : Nosso_Numero = "" : Valor = 0
+        Descricao = "" : Nosso_Numero = "" : Valor = 0 : Valor_Opcao = Classe_Financeiro_Busca_Lancamentos_Bancarios.Opcoes_Valor.Maior_Ou_Igual
+        Tipo_Cobranca = Nothing : Nota = "" : Cupom = "" : Sequencia = "" : Mostrar_Avulsas = True
         Mostrar_Minhas = True : Mostrar_Outros_Usuarios = True : Limitar_Dias = False : Quantidade_Dias = 0
         Detalhe_Filial.Inicializar() : Detalhe_Cliente.Inicializar() : Detalhe_Vendedor.Inicializar()
         Valor_Campo("Ordem_Filial") = 0 : Valor_Campo("Ordem_Cli_For") = 0 : Valor_Campo("Ordem_Vendedor") = 0

@@ -7,8 +7,8 @@ Imports S9_Utilitarios_Dados
 ''' <summary>
 ''' The filters of the searches of the collection (Tela_Busca_Cobranca_Pendencias): which search (Tipo_Busca: steps
 ''' with no result, protests not received, protested accounts paid and to be withdrawn), the branch, the kind of
-''' account (Tipo) and its step (Passo), the due date period (Data_De, Data_Ate) and the least value. Kept for the
-''' user by Gravar_Lista.
+''' account (Tipo) and its step (Passo), the due date period (Data_De, Data_Ate), the period the accounts were sent to
+''' protest in and the least value. Kept for the user by Gravar_Lista.
 ''' </summary>
 Public Class Classe_Financeiro_Cobranca_Manutencao_Filtro
     Inherits Classe_Configuracoes_Filtros
@@ -134,6 +134,25 @@ Public Class Classe_Financeiro_Cobranca_Manutencao_Filtro
         End Set
     End Property
 
+    ''' <summary>The period the protested accounts were sent to protest in (their protest step taken), in the searches of protests.</summary>
+    Public Property Data_Pesquisa_Protestado_De As Date?
+        Get
+            Return Data("Data_Pesquisa_Protestado_De")
+        End Get
+        Set(value As Date?)
+            Data("Data_Pesquisa_Protestado_De", value)
+        End Set
+    End Property
+
+    Public Property Data_Pesquisa_Protestado_Ate As Date?
+        Get
+            Return Data("Data_Pesquisa_Protestado_Ate")
+        End Get
+        Set(value As Date?)
+            Data("Data_Pesquisa_Protestado_Ate", value)
+        End Set
+    End Property
+
     ''' <summary>The least value of the accounts (0: any).</summary>
     Public Property Valor As Decimal
         Get
@@ -169,6 +188,8 @@ Public Class Classe_Financeiro_Cobranca_Manutencao_Filtro
         Passo = 0
         Data_De = Nothing
         Data_Ate = Nothing
+        Data_Pesquisa_Protestado_De = Nothing
+        Data_Pesquisa_Protestado_Ate = Nothing
         Valor = 0
         Detalhe_Filial.Inicializar()
         Valor_Campo("Ordem_Filial") = 0
@@ -191,6 +212,22 @@ Public Class Classe_Financeiro_Cobranca_Manutencao_Filtro
                 Dim Pagas = Contas.Where(Function(C) C.Protestado AndAlso C.Situacao <> Aberta).Select(Function(C) C.Ordem)
                 Consulta = Consulta.Where(Function(P) Pagas.Contains(P.Ordem_Conta))
         End Select
+        If Tipo_Busca <> Enum_Tipo_Busca_Cobranca.Cobrancas_Sem_Resultado AndAlso Tipo_Busca <> Enum_Tipo_Busca_Cobranca.Pendencia_Pago AndAlso
+           (Data_Pesquisa_Protestado_De.HasValue OrElse Data_Pesquisa_Protestado_Ate.HasValue) Then
+            ' The accounts whose protest step was taken in the period.
+            Dim Protesto = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Passos_Cobranca.Protesto))
+            Dim Protestos = Contexto.Set(Of View_Financeiro_Cobranca_Passos)().Where(Function(P) P.Concluido AndAlso P.Tipo_Passo_Cobranca = Protesto)
+            If Data_Pesquisa_Protestado_De.HasValue Then
+                Dim De = Data_Pesquisa_Protestado_De.Value
+                Protestos = Protestos.Where(Function(P) P.Data_Conclusao >= De)
+            End If
+            If Data_Pesquisa_Protestado_Ate.HasValue Then
+                Dim Ate = Data_Pesquisa_Protestado_Ate.Value.AddDays(1)
+                Protestos = Protestos.Where(Function(P) P.Data_Conclusao < Ate)
+            End If
+            Dim Protestadas = Protestos.Select(Function(P) P.Ordem_Conta)
+            Consulta = Consulta.Where(Function(P) Protestadas.Contains(P.Ordem_Conta))
+        End If
         Dim Filial = Ordem_Filial, Codigo = Tipo, Item = Passo, Minimo = Valor
         If Filial <> 0 Then Consulta = Consulta.Where(Function(P) P.Ordem_Filial_Conta_Pagar = Filial)
         If Codigo <> "" Then Consulta = Consulta.Where(Function(P) P.Tipo_Conta_Pagar = Codigo)

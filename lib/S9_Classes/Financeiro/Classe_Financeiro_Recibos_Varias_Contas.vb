@@ -34,6 +34,7 @@ Public Class Classe_Financeiro_Recibos_Varias_Contas
         If Ambiente.Filial_Atual.Instancia IsNot Nothing Then
             Detalhe_Filial.Desabilita_Buscas = True
             Detalhe_Filial.Valor_Salvar = CInt(Ambiente.Filial_Atual.Instancia.Ordem)
+            Detalhe_Filial.Valor_Chave = Ambiente.Filial_Atual.Instancia.Codigo
             Detalhe_Filial.Valor_Detalhe = CStr(Ambiente.Filial_Atual.Instancia.Nome)
             Detalhe_Filial.Desabilita_Buscas = False
         End If

@@ -133,7 +133,8 @@ Public Class Classe_Movimento_NFe_Complementar
         Dim Itens = Controlador_Itens.Lista_Sem_Excluidos
         If Itens.Count = 0 Then Throw New InvalidOperationException("A nota complementar não tem itens.")
         If Not Itens.Any(Function(I) I.Preco_Total_Com_Desconto <> 0 OrElse I.Linha_Banco_Dados.ICMS_Normal_Valor <> 0 OrElse
-                                     I.Linha_Banco_Dados.ICMS_Simples_Valor <> 0 OrElse I.Linha_Banco_Dados.IPI_Valor_Devolvido <> 0) Then
+                                     I.Linha_Banco_Dados.ICMS_Simples_Valor <> 0 OrElse I.Linha_Banco_Dados.IPI_Valor_Devolvido <> 0 OrElse
+                                     I.Linha_Banco_Dados.Frete_Valor <> 0 OrElse I.Linha_Banco_Dados.Despesa_Acessoria <> 0) Then
             Throw New InvalidOperationException("Informe o valor ou o imposto a complementar.")
         End If
         If Controlador_Movimento_NFe.Acha1(Linha.Ordem, S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe) AndAlso
