@@ -241,13 +241,16 @@ Public Class JaltaRioTextBox
     End Sub
 
     ''' <summary>
-    ''' A field whose Value is bound shows and edits that value (Propriedade_Value is bound to Value); one whose Texto is bound
-    ''' shows and edits that text.
+    ''' A field whose Value is bound shows and edits that value (Propriedade_Value is bound to Value, as typed); one whose
+    ''' Valor_Salvar or Binding_Chave is bound instead shows that value and gives back the text typed when it loses the
+    ''' focus, as a code typed is looked up; one whose Texto is bound shows and edits that text.
     ''' </summary>
     Protected Overrides Sub OnInitialized(e As EventArgs)
         MyBase.OnInitialized(e)
-        If BindingOperations.IsDataBound(Me, ValueProperty) AndAlso Not BindingOperations.IsDataBound(Me, Propriedade_Value) Then
-            SetBinding(Propriedade_Value, New Binding("Value") With {.Source = Me, .Mode = BindingMode.TwoWay, .UpdateSourceTrigger = UpdateSourceTrigger.PropertyChanged})
+        Dim Valor_Tela = {ValueProperty, Valor_SalvarProperty, Binding_ChaveProperty}.FirstOrDefault(Function(P) BindingOperations.IsDataBound(Me, P))
+        If Valor_Tela IsNot Nothing AndAlso Not BindingOperations.IsDataBound(Me, Propriedade_Value) Then
+            SetBinding(Propriedade_Value, New Binding(Valor_Tela.Name) With {.Source = Me, .Mode = BindingMode.TwoWay,
+                       .UpdateSourceTrigger = If(Valor_Tela Is ValueProperty, UpdateSourceTrigger.PropertyChanged, UpdateSourceTrigger.LostFocus)})
         End If
         If BindingOperations.IsDataBound(Me, TextoProperty) AndAlso Not BindingOperations.IsDataBound(Me, TextProperty) Then
             SetBinding(TextProperty, New Binding("Texto") With {.Source = Me, .Mode = BindingMode.TwoWay})
@@ -927,7 +930,7 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly Valor_SalvarProperty As DependencyProperty = DependencyProperty.Register("Valor_Salvar", GetType(Object), GetType(JaltaRioTextBox))
+    Public Shared ReadOnly Valor_SalvarProperty As DependencyProperty = DependencyProperty.Register("Valor_Salvar", GetType(Object), GetType(JaltaRioTextBox), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault))
     Public Property Valor_Salvar As Object
         Get
             Return CType(GetValue(Valor_SalvarProperty), Object)
@@ -1947,7 +1950,7 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly Binding_ChaveProperty As DependencyProperty = DependencyProperty.Register("Binding_Chave", GetType(Object), GetType(JaltaRioTextBox))
+    Public Shared ReadOnly Binding_ChaveProperty As DependencyProperty = DependencyProperty.Register("Binding_Chave", GetType(Object), GetType(JaltaRioTextBox), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault))
     Public Property Binding_Chave As Object
         Get
             Return CType(GetValue(Binding_ChaveProperty), Object)
@@ -2677,7 +2680,7 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly ValueProperty As DependencyProperty = DependencyProperty.Register("Value", GetType(Object), GetType(JaltaRioTextBox))
+    Public Shared ReadOnly ValueProperty As DependencyProperty = DependencyProperty.Register("Value", GetType(Object), GetType(JaltaRioTextBox), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault))
     Public Property Value As Object
         Get
             Return CType(GetValue(ValueProperty), Object)
