@@ -1,3 +1,4 @@
+Imports S9_Ambiente
 Imports S9_Classes
 Imports Xunit
 
@@ -24,6 +25,19 @@ Public Class Tabela_Preco_Testes
         Assert.Equal(3, Com_Preco.Linha_Banco_Dados.Ordem_Tabela_Preco)
         Assert.Equal(8D, Promocional.Preco_Unitario)
         Assert.Equal(5D, Sem_Preco.Preco_Unitario)
+    End Sub
+
+    ''' <summary>
+    ''' The sale start's price table list gives the start's Ordem_Tabela_Preco, which the new sale takes, the entry picked
+    ''' by its SelectedValuePath: the Ordem of the table among the entries TabelaCombo lists.
+    ''' </summary>
+    <Fact>
+    Public Sub Inicio_Da_Venda_Toma_A_Ordem_Da_Tabela_Escolhida()
+        Dim X As XNamespace = "http://schemas.microsoft.com/winfx/2006/xaml"
+        Dim Combo = XElement.Parse(Campos_Ligados_Testes.Fonte("UC_Movimento_Layout_Mercado_Inicial.xaml")).Descendants().Single(Function(E) CStr(E.Attribute(X + "Name")) = "ComoBox_Tabela_Preco")
+        Dim Atacado As New Item_Lista(7, "Atacado")
+        Assert.Matches("^\{Binding DataContext\.Ordem_Tabela_Preco,", CStr(Combo.Attribute("SelectedValue")))
+        Assert.Equal(7, GetType(Item_Lista).GetProperty(CStr(Combo.Attribute("SelectedValuePath"))).GetValue(Atacado))
     End Sub
 
 End Class

@@ -161,11 +161,19 @@ Public Class JaltaRioComboBox
         If Not Equals(Lista.SelectedValue, e.NewValue) Then Lista.SelectedValue = e.NewValue
     End Sub
 
+    ''' <summary>The item given in SelectedItemBind is the one chosen.</summary>
+    Private Shared Sub Item_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim Lista As JaltaRioComboBox = CType(d, JaltaRioComboBox)
+        If Not Equals(Lista.SelectedItem, e.NewValue) Then Lista.SelectedItem = e.NewValue
+    End Sub
+
     Protected Overrides Sub OnSelectionChanged(e As SelectionChangedEventArgs)
         MyBase.OnSelectionChanged(e)
         If Not Equals(Valor, SelectedValue) Then SetCurrentValue(ValorProperty, SelectedValue)
         If Not Equals(Selected_Value, SelectedValue) Then SetCurrentValue(Selected_ValueProperty, SelectedValue)
         If Not Equals(SelectedValue_Field, SelectedValue) Then SetCurrentValue(SelectedValue_FieldProperty, SelectedValue)
+        If Not Equals(DataEscolhidoCodigo, SelectedValue) Then SetCurrentValue(DataEscolhidoCodigoProperty, SelectedValue)
+        If Not Equals(SelectedItemBind, SelectedItem) Then SetCurrentValue(SelectedItemBindProperty, SelectedItem)
         If SelectedItem IsNot Nothing AndAlso Mensagem_Erro <> "" Then Mensagem_Erro = ""
     End Sub
 
@@ -539,7 +547,7 @@ Public Class JaltaRioComboBox
         End Set
     End Property
 
-    Public Shared ReadOnly DataEscolhidoCodigoProperty As DependencyProperty = DependencyProperty.Register("DataEscolhidoCodigo", GetType(Object), GetType(JaltaRioComboBox))
+    Public Shared ReadOnly DataEscolhidoCodigoProperty As DependencyProperty = DependencyProperty.Register("DataEscolhidoCodigo", GetType(Object), GetType(JaltaRioComboBox), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Valor_Mudou))
     Public Property DataEscolhidoCodigo As Object
         Get
             Return CType(GetValue(DataEscolhidoCodigoProperty), Object)
@@ -1929,7 +1937,7 @@ Public Class JaltaRioComboBox
         End Set
     End Property
 
-    Public Shared ReadOnly ItemsSourceBindProperty As DependencyProperty = DependencyProperty.Register("ItemsSourceBind", GetType(Object), GetType(JaltaRioComboBox))
+    Public Shared ReadOnly ItemsSourceBindProperty As DependencyProperty = DependencyProperty.Register("ItemsSourceBind", GetType(Object), GetType(JaltaRioComboBox), New PropertyMetadata(Nothing, AddressOf Lista_Mudou))
     Public Property ItemsSourceBind As Object
         Get
             Return CType(GetValue(ItemsSourceBindProperty), Object)
@@ -1949,7 +1957,7 @@ Public Class JaltaRioComboBox
         End Set
     End Property
 
-    Public Shared ReadOnly DisplayMemberPathBindProperty As DependencyProperty = DependencyProperty.Register("DisplayMemberPathBind", GetType(String), GetType(JaltaRioComboBox))
+    Public Shared ReadOnly DisplayMemberPathBindProperty As DependencyProperty = DependencyProperty.Register("DisplayMemberPathBind", GetType(String), GetType(JaltaRioComboBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioComboBox).DisplayMemberPath = CStr(e.NewValue)))
     Public Property DisplayMemberPathBind As String
         Get
             Return CType(GetValue(DisplayMemberPathBindProperty), String)
@@ -1999,7 +2007,7 @@ Public Class JaltaRioComboBox
         End Set
     End Property
 
-    Public Shared ReadOnly SelectedItemBindProperty As DependencyProperty = DependencyProperty.Register("SelectedItemBind", GetType(Object), GetType(JaltaRioComboBox))
+    Public Shared ReadOnly SelectedItemBindProperty As DependencyProperty = DependencyProperty.Register("SelectedItemBind", GetType(Object), GetType(JaltaRioComboBox), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Item_Mudou))
     Public Property SelectedItemBind As Object
         Get
             Return CType(GetValue(SelectedItemBindProperty), Object)

@@ -23,7 +23,8 @@ Public Class Classe_Financeiro_Contas_Filtros_Configuracoes_v2
 
     Public ReadOnly Property Campos_Remover As New List(Of Itens_Filtro_Pesquisa)
     Public ReadOnly Property Tipos_Remover As New List(Of Tipos_De_Conta_Grupo)
-    Public ReadOnly Property Opcoes_Tipos_De_Conta As New ObservableCollection(Of Tipos_De_Conta_Grupo)
+    ''' <summary>The groups of account kinds that may be chosen: code and name, as the settings screen lists them.</summary>
+    Public ReadOnly Property Opcoes_Tipos_De_Conta As New ObservableCollection(Of Item_Lista)
 
     Public Sub New(Nome_Busca As String)
         _Nome_Tela = "BUSCA_FINANCEIRO_" & If(Nome_Busca, "").ToUpper()
@@ -43,7 +44,7 @@ Public Class Classe_Financeiro_Contas_Filtros_Configuracoes_v2
     Public Sub Atualiza_Tipos_De_Conta()
         Opcoes_Tipos_De_Conta.Clear()
         For Each Tipo As Tipos_De_Conta_Grupo In [Enum].GetValues(GetType(Tipos_De_Conta_Grupo))
-            If Not Tipos_Remover.Contains(Tipo) Then Opcoes_Tipos_De_Conta.Add(Tipo)
+            If Not Tipos_Remover.Contains(Tipo) Then Opcoes_Tipos_De_Conta.Add(New Item_Lista(CInt(Ex_Enumeradores.Ler_Codigo(Tipo)), Ex_Enumeradores.Ler_Nome(Tipo)))
         Next
     End Sub
 
@@ -175,7 +176,7 @@ Public Class Classe_Financeiro_Contas_Filtros_Configuracoes_v2
         _Campo1 = CType(CInt(Lidos.Valor_Campo("CAMPO1", CInt(_Campo1))), Itens_Filtro_Pesquisa)
         _Campo2 = CType(CInt(Lidos.Valor_Campo("CAMPO2", CInt(_Campo2))), Itens_Filtro_Pesquisa)
         _Campo3 = CType(CInt(Lidos.Valor_Campo("CAMPO3", CInt(_Campo3))), Itens_Filtro_Pesquisa)
-        _Tipos_De_Conta = Lidos.Valor_Campo("TIPOS_DE_CONTA", _Tipos_De_Conta)
+        _Tipos_De_Conta = CInt(Lidos.Valor_Campo("TIPOS_DE_CONTA", _Tipos_De_Conta))
         _Sempre_Mostrar = CStr(Lidos.Valor_Campo("SEMPRE_MOSTRAR", "False")).Equals("True", StringComparison.OrdinalIgnoreCase)
     End Sub
 
