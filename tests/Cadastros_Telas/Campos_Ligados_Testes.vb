@@ -132,6 +132,35 @@ Public Class Campos_Ligados_Testes
     End Sub
 
     ''' <summary>
+    ''' The receipt cheques panel's count and interval boxes hand what is typed (the Decimal of a numeric box) in the type of
+    ''' the members they bind, as Regras_Numericas.No_Tipo_De gives it back: 3 typed are launched as 3 cheques a month apart,
+    ''' then 2 typed every 15 days as 2.
+    ''' </summary>
+    <Fact>
+    Public Sub Cheques_Recebidos_Digitados_Chegam_Na_Quantidade_E_No_Intervalo()
+        Dim Cheques As New Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2(Pagar_Receber.Receber)
+        Cheques.Detalhe_Banco.Desabilita_Buscas = True
+        Cheques.Detalhe_Banco.Valor_Salvar = 7
+        Dim Digitar = Sub(Caixa As String, Valor As Decimal)
+                          Dim Membro = Propriedade(Cheques, Caminho("UC_Rec_Cheques_v2", Caixa, "Value"))
+                          Membro.SetValue(Cheques, JaltaRioControls.Regras_Numericas.No_Tipo_De(Valor, Membro.GetValue(Cheques)))
+                      End Sub
+        For Each Lancamento In {(Qtde:=3D, Intervalo:=1D, Unidade:=Unidade_Medida_Intervalo.Meses, Fim:=New Date(2026, 3, 10)),
+                                (Qtde:=2D, Intervalo:=15D, Unidade:=Unidade_Medida_Intervalo.Dias, Fim:=New Date(2026, 1, 25))}
+            Cheques.Lista_Formas_Contas.Clear()
+            Cheques.Valor = 90D
+            Cheques.Codigo_Cheque = "1"
+            Cheques.Data_Inicial = New Date(2026, 1, 10)
+            Cheques.Tipo_Intervalo = Lancamento.Unidade
+            Digitar("TextBox_Quantidade_Parcelas", Lancamento.Qtde)
+            Digitar("TextBox_Intervalo", Lancamento.Intervalo)
+            Cheques.Adicionar_Cheque()
+            Assert.Equal(CInt(Lancamento.Qtde), Cheques.Lista_Formas_Contas.Count)
+            Assert.Equal(Lancamento.Fim, Cheques.Lista_Formas_Contas.Last().Data_Vencimento.Value)
+        Next
+    End Sub
+
+    ''' <summary>
     ''' The entry settings' defaults: every setting ticked on its panel (where its check boxes bind) and the NF-e chosen as the
     ''' note model (by the value its list gives) are written, read back ticked by the settings the entry screen reads, and give
     ''' a new entry that model.

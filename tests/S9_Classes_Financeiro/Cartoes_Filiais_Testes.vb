@@ -43,7 +43,7 @@ Public Class Cartoes_Filiais_Testes
         ' No range of the branch holds seven installments.
         Cartoes.Valor = 70D
         Cartoes.Quantidade_Parcelas = 7
-        Assert.Equal("Parcelas", Assert.Throws(Of Campo_Incorreto)(Sub() Cartoes.Adicionar_Cartao()).Nome_Campo)
+        Assert.Equal("Qtde.", Assert.Throws(Of Campo_Incorreto)(Sub() Cartoes.Adicionar_Cartao()).Nome_Campo)
     End Sub
 
 End Class

@@ -44,16 +44,29 @@ Public Class Parcelas_Testes
         Assert.All(Cheques.Lista_Formas_Contas, Sub(C) Assert.Equal({"7", "1234", "5678", "4"}, {CStr(C.Ordem_Banco), C.Agencia, C.Conta, CStr(C.Ordem_Conta_Bancaria)}))
     End Sub
 
+    ''' <summary>
+    ''' Cheques past the most allowed, and a cheque with no number, are refused under the names by which the settlement panels
+    ''' mark their boxes: the count box of the receipt and payment cheques, cards and installments panels, the number box of
+    ''' the receipt cheques panel.
+    ''' </summary>
     <Fact>
-    Public Sub Cheques_Alem_Do_Maximo_Sao_Recusados()
+    Public Sub Cheques_Alem_Do_Maximo_Ou_Sem_Numero_Sao_Recusados_Na_Caixa_Do_Painel()
         Dim Cheques As New Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2(Pagar_Receber.Receber) With {.Cheques_Quantidade_Maxima = 2}
         Cheques.Detalhe_Banco.Desabilita_Buscas = True
         Cheques.Detalhe_Banco.Valor_Salvar = 7
         Cheques.Valor = 90D
         Cheques.Quantidade_Parcelas = 3
         Cheques.Codigo_Cheque = "1"
-        Assert.Throws(Of Valor_Fora_Limites)(Sub() Cheques.Adicionar_Cheque())
+        Dim Quantidade = Assert.Throws(Of Valor_Fora_Limites)(Sub() Cheques.Adicionar_Cheque()).Campo
         Assert.Empty(Cheques.Lista_Formas_Contas)
+        For Each Painel In {"UC_Rec_Cheques_v2", "UC_Pag_Cheques_v2", "UC_Rec_Cartoes_v2", "UC_Rec_Parcelamento"}
+            Assert.Contains("""" & Quantidade & """", Campos_Ligados_Testes.Fonte(Painel & ".xaml.vb"))
+        Next
+
+        Cheques.Quantidade_Parcelas = 2
+        Cheques.Codigo_Cheque = ""
+        Dim Numero = Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Cheques.Adicionar_Cheque()).Nome_Campo
+        Assert.Contains("ex.Nome_Campo = """ & Numero & """ Then", Campos_Ligados_Testes.Fonte("UC_Rec_Cheques_v2.xaml.vb"))
     End Sub
 
     <Fact>

@@ -2680,7 +2680,9 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly ValueProperty As DependencyProperty = DependencyProperty.Register("Value", GetType(Object), GetType(JaltaRioTextBox), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault))
+    ''' <summary>The value typed keeps the type of the number the screen gave (Regras_Numericas.No_Tipo_De), so it goes back to the screen's member.</summary>
+    Public Shared ReadOnly ValueProperty As DependencyProperty = DependencyProperty.Register("Value", GetType(Object), GetType(JaltaRioTextBox), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, Nothing,
+                                                                                           Function(d, Valor) Regras_Numericas.No_Tipo_De(Valor, d.GetValue(ValueProperty))))
     Public Property Value As Object
         Get
             Return CType(GetValue(ValueProperty), Object)

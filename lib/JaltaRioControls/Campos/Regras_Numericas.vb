@@ -49,6 +49,22 @@ Public Class Regras_Numericas
     End Function
 
     ''' <summary>
+    ''' O número Valor no tipo do número Modelo que a tela deu ao campo (uma quantidade digitada num campo ligado a
+    ''' um Integer volta Integer), pois o WPF não converte um Decimal para o número da tela; outro valor, ou um
+    ''' número que não cabe nesse tipo, volta como veio.
+    ''' </summary>
+    Public Shared Function No_Tipo_De(Valor As Object, Modelo As Object) As Object
+        If Not TypeOf Valor Is Decimal OrElse Modelo Is Nothing OrElse Modelo.GetType().IsEnum Then Return Valor
+        Dim Codigo = Type.GetTypeCode(Modelo.GetType())
+        If Codigo < TypeCode.SByte OrElse Codigo > TypeCode.Double Then Return Valor
+        Try
+            Return Convert.ChangeType(Valor, Codigo, CultureInfo.InvariantCulture)
+        Catch ex As OverflowException
+            Return Valor
+        End Try
+    End Function
+
+    ''' <summary>
     ''' Diz se o texto que ficaria no campo depois de uma tecla ainda é um número válido enquanto se
     ''' digita: sinal só no início e se aceito, um só separador decimal e só se há casas decimais, não
     ''' mais casas decimais que as do campo nem mais casas inteiras que as permitidas (0 = sem limite).

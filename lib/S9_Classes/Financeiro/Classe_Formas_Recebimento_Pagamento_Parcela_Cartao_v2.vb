@@ -103,7 +103,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2
         Dim Faixa As Administradoras_Cartao_Filial_Conta = Nothing
         If Faixas_Cartao IsNot Nothing AndAlso Faixas_Cartao.Count > 0 Then
             Faixa = Classe_Administradora_Cartoes_Filial.Configuracao_Para(Faixas_Cartao, Ordem_Filial, Quantidade_Parcelas)
-            If Faixa Is Nothing Then Throw New Campo_Incorreto("Parcelas", "Este cartão não aceita " & Quantidade_Parcelas & " parcela(s) nesta filial.")
+            If Faixa Is Nothing Then Throw New Campo_Incorreto("Qtde.", "Este cartão não aceita " & Quantidade_Parcelas & " parcela(s) nesta filial.")
         End If
 
         Dim Inicio = Data_Inicial

@@ -56,7 +56,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2
                          If(Configuracoes Is Nothing, 0, Configuracoes.Cheques_Maxima_Dias))
         If Tipo_RecPag = Pagar_Receber.Pagar Then Tomar_Conta_Bancaria()
         If Detalhe_Banco.Valor_Salvar Is Nothing OrElse Val(Detalhe_Banco.Valor_Salvar) = 0 Then Throw New Campo_Obrigatorio_Branco("Banco")
-        If String.IsNullOrWhiteSpace(Codigo_Cheque) Then Throw New Campo_Obrigatorio_Branco("Número do Cheque")
+        If String.IsNullOrWhiteSpace(Codigo_Cheque) Then Throw New Campo_Obrigatorio_Branco("Número")
         If Cheques_Aceitar_Apenas_Pre_Datados AndAlso If(Data_Inicial, Date.Today).Date <= Date.Today Then
             Throw New Campo_Incorreto("Data", "Só são aceitos cheques pré-datados.")
         End If
@@ -74,7 +74,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2
     Public Sub Dividir_Pela_Tabela_Preco()
         If Valor <= 0 Then Throw New Campo_Obrigatorio_Branco("Valor")
         If Detalhe_Banco.Valor_Salvar Is Nothing OrElse Val(Detalhe_Banco.Valor_Salvar) = 0 Then Throw New Campo_Obrigatorio_Branco("Banco")
-        If String.IsNullOrWhiteSpace(Codigo_Cheque) Then Throw New Campo_Obrigatorio_Branco("Número do Cheque")
+        If String.IsNullOrWhiteSpace(Codigo_Cheque) Then Throw New Campo_Obrigatorio_Branco("Número")
         If Tipo_RecPag = Pagar_Receber.Receber Then Verificar_Permissoes(Tipo_Conta)
         Completar_Cheques(Dividir_Pelo_Plano(Plano_Tabela(Ordem_Tabela_Preco), Tipo_Conta))
     End Sub

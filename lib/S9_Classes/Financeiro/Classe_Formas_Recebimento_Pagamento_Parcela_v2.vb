@@ -144,7 +144,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_v2
     Protected Sub Validar_Parcelas(Maximo_Parcelas As Integer, Optional Maximo_Dias As Integer = 0)
         If Valor <= 0 Then Throw New Campo_Obrigatorio_Branco("Valor")
         If Quantidade_Parcelas < 1 OrElse (Maximo_Parcelas > 0 AndAlso Quantidade_Parcelas > Maximo_Parcelas) Then
-            Throw New Valor_Fora_Limites("Parcelas", 1, If(Maximo_Parcelas > 0, Maximo_Parcelas, Integer.MaxValue))
+            Throw New Valor_Fora_Limites("Qtde.", 1, If(Maximo_Parcelas > 0, Maximo_Parcelas, Integer.MaxValue))
         End If
         If Maximo_Dias > 0 AndAlso (Vencimento(Quantidade_Parcelas) - Date.Today).TotalDays > Maximo_Dias Then
             Throw New Valor_Fora_Limites("Vencimento", Date.Today, Date.Today.AddDays(Maximo_Dias),
