@@ -107,14 +107,19 @@ Public Class Campos_Ligados_Testes
         Ligados("Tela_Email_Manutencao", GetType(Classe_Emails_Enviados), "", "DataGrid_Emails")
         Ligados("UC_Classes_Impostos_Busca_Operacoes_Relacionadas", GetType(Classe_Classe_Imposto_Operacao), "Controlador_Operacoes.", "Lista_Operacoes")
         Ligados("Tela_Financeiro_Recibo_Varias_Contas", GetType(Classe_Financeiro_Recibos_Varias_Contas), "", "Filial_Busca", "Filial_Nome", "Cliente_Busca", "Cliente_Nome")
+        Ligados("UC_Movimento_Importar_XML_Vendedores", GetType(Classe_Importacao_XML), "", "Vendedor1_Busca", "Vendedor1_Nome_Busca", "Vendedor2_Busca", "Vendedor2_Nome_Busca")
+        Ligados("Tela_Rel_Comparativo_Vendas_Compras", GetType(Classe_Relatorio_Comparativo_Vendas_Compras), "", "cboMes", "cboAno")
+        Ligados("UC_Movimento_Descontos_Acrescimos_Adm", GetType(Classe_Liberar_Limite_Desconto_Acrescimo_Movimento), "", "Desconto_Prod", "Desconto_Serv")
     End Sub
 
     ''' <summary>
     ''' Bindings left naming members nothing has, as nothing reads what they would hold, by screen: the receipt's "Incluir contas
-    ''' pendentes" and its print buttons' lock, the bank account's slip configuration, bank use and extra field.
+    ''' pendentes" and its print buttons' lock, the bank account's slip configuration, bank use and extra field, the XML
+    ''' import's sellers' Cadastro_Selecionado (a box property nothing reads).
     ''' </summary>
     Private Shared ReadOnly Sem_Leitor As New Dictionary(Of String, String()) From {
         {"Tela_Financeiro_Recibo_Varias_Contas", {"Incluir_Documentos_Sem_Previsao", "Bloquear_Botoes_Imprimir"}},
+        {"UC_Movimento_Importar_XML_Vendedores", {"Detalhe_Vendedor1.Cadastro_Selecionado", "Detalhe_Vendedor2.Cadastro_Selecionado"}},
         {"UC_Contas_Bancarias_Boleto", {"Detalhe_Selecionado.Detalhe_Conta_Bancaria_Boleto", "Detalhe_Selecionado.Campo8", "Detalhe_Selecionado.Campo10"}}}
 
     ''' <summary>
@@ -235,7 +240,7 @@ Public Class Campos_Ligados_Testes
     End Function
 
     ''' <summary>The path of a binding ("{Binding Caminho, ...}" or "{Binding ..., Path=Caminho}"; "" when none).</summary>
-    Private Shared Function Caminho_Da_Ligacao(Valor As String) As String
+    Friend Shared Function Caminho_Da_Ligacao(Valor As String) As String
         Dim Achado = Regex.Match(If(Valor, ""), "^\{Binding (?:Path=)?([\w.]+)\s*[,}]|[{,]\s*Path=([\w.]+)")
         Return Achado.Groups(1).Value & Achado.Groups(2).Value
     End Function

@@ -127,4 +127,22 @@ Public Class Classe_Imposto_Testes
         Assert.Equal({1, 2}, Listadas.Cast(Of View_Classe_Imposto_Operacao)().Select(Function(O) O.Ordem))
     End Sub
 
+    ''' <summary>The related operations panel of two tax classes lists each class's operation by the name its item template shows.</summary>
+    <Fact>
+    Public Sub Operacoes_Relacionadas_Mostram_O_Nome_Da_Operacao()
+        Dim Modelo = XElement.Parse(Campos_Ligados_Testes.Fonte("UC_Classes_Impostos_Busca_Operacoes_Relacionadas.xaml")).Descendants().Single(Function(E) E.Name.LocalName = "DataTemplate")
+        Dim Caminho = Campos_Ligados_Testes.Caminho_Da_Ligacao(CStr(Modelo.Descendants().Single().Attribute("Text")))
+        For Each Classe In {(Ordem:=1, Operacao:=2, Nome:="Venda isenta"), (Ordem:=4, Operacao:=7, Nome:="Devolução")}
+            Dim Operacoes As Classe_Classe_Imposto_Operacao = Nothing
+            Consultas_Traduzidas_Testes.Servidor(
+                Sub()
+                    Operacoes = New Classe_Classe_Imposto_Operacao
+                    Operacoes.Pesquisar(Classe.Ordem, True)
+                End Sub,
+                New Dictionary(Of String, IEnumerable) From {{"View_Classe_Imposto_Operacao", {New View_Classe_Imposto_Operacao With {.Ordem = 1, .Ordem_Classe_Imposto = Classe.Ordem, .Ordem_Operacao = Classe.Operacao}}},
+                                                             {"Operacoes", {New Operacoes With {.Ordem = Classe.Operacao, .Nome = Classe.Nome}}}})
+            Assert.Equal(Classe.Nome, Campos_Ligados_Testes.Ler(Assert.Single(Operacoes.Lista.Cast(Of Object)()), Caminho))
+        Next
+    End Sub
+
 End Class

@@ -29,4 +29,29 @@ Public Class Descontos_Acrescimos_Movimento_Testes
         Assert.Throws(Of Campo_Incorreto)(Sub() Desconto.Novo_Desc_Acr_Percentual_Geral = -1D)
     End Sub
 
+    ''' <summary>
+    ''' The discount typed on the release panel (where its boxes bind) is what the employee releases, up to his own maximum:
+    ''' 5 % of products by one whose limit is 20 % gives 5 %, services left blank keep their limit, and 30 % is refused under
+    ''' the name by which the panel marks its products box.
+    ''' </summary>
+    <Fact>
+    Public Sub Desconto_Liberado_E_O_Digitado_Ate_O_Limite_Do_Funcionario()
+        Const Painel = "UC_Movimento_Descontos_Acrescimos_Adm"
+        Dim Gerente As New S9_Classe_Dados.Funcionarios With {.Ordem = 9, .Codigo = "9", .Apelido = "Gerente", .Desconto_Maximo = 20D, .Desconto_Maximo_Serv = 10D,
+                                                             .Senha = JaltaRio_Funcoes.Extensoes_Criptografia_Shop8.Criptografa_Texto2("123")}
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Liberacao As New Classe_Liberar_Limite_Desconto_Acrescimo_Movimento With {.Valor_Desconto_Liberado_Serv = 3D, .Senha_Funcionario = "123"}
+                Liberacao.Detalhe_Funcionario.Valor_Chave = "9"
+                Dim Desconto_Produtos = Campos_Ligados_Testes.Caminho(Painel, "Desconto_Prod", "Valor")
+                Campos_Ligados_Testes.Escrever(Liberacao, Desconto_Produtos, 5D)
+                Liberacao.Validar_Liberacao_Desconto()
+                Assert.Equal({5D, 3D}, {Liberacao.Novo_Valor_Desconto_Liberado_Prod, Liberacao.Novo_Valor_Desconto_Liberado_Serv})
+
+                Campos_Ligados_Testes.Escrever(Liberacao, Desconto_Produtos, 30D)
+                Dim Recusa = Assert.Throws(Of Campo_Incorreto)(Sub() Liberacao.Validar_Liberacao_Desconto())
+                Assert.Contains("Case """ & Recusa.Nome_Campo & """", Campos_Ligados_Testes.Fonte(Painel & ".xaml.vb"))
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Funcionarios", {Gerente}}})
+    End Sub
+
 End Class

@@ -64,4 +64,21 @@ Public Class Movimento_Entrada_Importacao_XML_Testes
         Assert.Equal("60", Classe_Importacao_XML.Codigo_ICMS_Do_Regime("60", False))
     End Sub
 
+    ''' <summary>
+    ''' A return's seller typed by his code in the XML import's sellers panel (where its code box binds) is found by it, with
+    ''' the name its name box shows, so Ok takes him and the import writes his key (Ordem) as the movement's seller.
+    ''' </summary>
+    <Fact>
+    Public Sub Vendedor_Digitado_Pelo_Codigo_E_Achado_Com_Seu_Nome()
+        Const Painel = "UC_Movimento_Importar_XML_Vendedores"
+        Dim Importacao As Classe_Importacao_XML = Nothing
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Importacao = New Classe_Importacao_XML(Nothing)
+                Campos_Ligados_Testes.Escrever(Importacao, Campos_Ligados_Testes.Caminho(Painel, "Vendedor1_Busca", "Text"), "011")
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Funcionarios", {New S9_Classe_Dados.Funcionarios With {.Ordem = 5, .Codigo = "011", .Apelido = "Ana", .Ordem_Cli_For = 40}}}})
+        Assert.Equal(5, CInt(Importacao.Detalhe_Vendedor1.Valor_Salvar))
+        Assert.Equal("Ana", Campos_Ligados_Testes.Ler(Importacao, Campos_Ligados_Testes.Caminho(Painel, "Vendedor1_Nome_Busca", "Text")))
+    End Sub
+
 End Class

@@ -18,4 +18,28 @@ Public Class Comparativo_Vendas_Compras_Testes
         Assert.Equal({5D, 17D}, Meses.Select(Function(M) M.Valor_Saida))
     End Sub
 
+    ''' <summary>
+    ''' The month and year chosen on the chart's lists (March, by the name the month list shows, and a past year of the year
+    ''' list) start the months the chart reads: from 1 March to the end of October of that year.
+    ''' </summary>
+    <Fact>
+    Public Sub Grafico_Le_Os_Meses_Do_Mes_E_Do_Ano_Escolhidos()
+        Const Tela = "Tela_Rel_Comparativo_Vendas_Compras"
+        Dim Ano = New S9_Recursos.Lista_Anos().Last()
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Relatorio As New Classe_Relatorio_Comparativo_Vendas_Compras
+                Dim Caminho = Function(Combo As String, Atributo As String) Campos_Ligados_Testes.Caminho(Tela, Combo, Atributo)
+                Dim Marco = CType(Campos_Ligados_Testes.Ler(Relatorio, Caminho("cboMes", "ItemsSource")), IEnumerable).Cast(Of Object)().
+                    Single(Function(M) CStr(Campos_Ligados_Testes.Ler(M, Caminho("cboMes", "DisplayMemberPath"))) = "Março")
+                Campos_Ligados_Testes.Escrever(Relatorio, Caminho("cboMes", "SelectedValue"), Campos_Ligados_Testes.Ler(Marco, Caminho("cboMes", "SelectedValuePath")))
+                Campos_Ligados_Testes.Escrever(Relatorio, Caminho("cboAno", "SelectedValue"), Ano)
+                Relatorio.Detalhe_Filial.Desabilita_Buscas = True
+                Relatorio.Detalhe_Filial.Valor_Salvar = 3
+                Relatorio.Gerar_Grafico()
+            End Sub)
+        Dim Consulta = Servidor.Comandos.FindIndex(Function(C) C.Contains("FROM [dbo].[Movimento]"))
+        Assert.Equal({New Date(Ano, 3, 1), New Date(Ano, 11, 1)}, Servidor.Valores(Consulta).Values.OfType(Of Date)().OrderBy(Function(D) D))
+    End Sub
+
 End Class

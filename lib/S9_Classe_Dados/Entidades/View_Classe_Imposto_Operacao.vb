@@ -1,3 +1,4 @@
+Imports System.ComponentModel.DataAnnotations.Schema
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
@@ -443,6 +444,18 @@ Public Class View_Classe_Imposto_Operacao
         End Get
         Set(value As Decimal)
             SetProperty(_Imp_Fiscal_Percentual_Servico, value)
+        End Set
+    End Property
+
+    ''' <summary>The name of the operation, as the lists of a class's operations show it (not stored).</summary>
+    Private _Nome As String
+    <NotMapped>
+    Public Property Nome As String
+        Get
+            Return _Nome
+        End Get
+        Set(value As String)
+            SetProperty(_Nome, value)
         End Set
     End Property
 

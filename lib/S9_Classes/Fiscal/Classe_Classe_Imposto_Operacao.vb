@@ -473,6 +473,20 @@ Public Class Classe_Classe_Imposto_Operacao
         If Not Somente_Leitura AndAlso Lista IsNot Nothing Then AddHandler DirectCast(Lista, INotifyCollectionChanged).CollectionChanged, AddressOf Lista_Alterada
     End Sub
 
+    ''' <summary>Searches as every register does; each operation listed shows the name of its operation.</summary>
+    Public Overrides Sub Executa_Pesquisa(Optional Consulta As IQueryable = Nothing, Optional Pagina As Integer = 0, Optional Atualizar As Boolean = False,
+                                          Optional Sem_Rastreamento As Boolean = False, Optional Acrescentar As Boolean = False,
+                                          Optional Selecionar_Primeira As Boolean = False, Optional Sem_Evento As Boolean = False)
+        MyBase.Executa_Pesquisa(Consulta, Pagina, Atualizar, Sem_Rastreamento, Acrescentar, Selecionar_Primeira, Sem_Evento)
+        If Lista Is Nothing Then Exit Sub
+        Dim Linhas = Lista.OfType(Of View_Classe_Imposto_Operacao)().ToList()
+        Dim Ordens = Linhas.Select(Function(O) O.Ordem_Operacao).Distinct().ToList()
+        Dim Nomes = Contexto_Lista.Set(Of Operacoes)().AsNoTracking().Where(Function(O) Ordens.Contains(O.Ordem)).ToDictionary(Function(O) O.Ordem, Function(O) O.Nome)
+        For Each Operacao In Linhas.Where(Function(O) Nomes.ContainsKey(O.Ordem_Operacao))
+            Operacao.Nome = Nomes(Operacao.Ordem_Operacao)
+        Next
+    End Sub
+
     Private Sub Lista_Alterada(sender As Object, e As NotifyCollectionChangedEventArgs)
         If e.OldItems Is Nothing OrElse sender IsNot Lista Then Exit Sub
         For Each Item In e.OldItems

@@ -79,14 +79,14 @@ Public Class Classe_Importacao_XML
     ''' <summary>The sellers of a returned sale (an entry of a DEV operation) the import takes.</summary>
     Public ReadOnly Property Detalhe_Vendedor1 As Detalhes_Sub_Tabela(Of Funcionarios)
         Get
-            If _Detalhe_Vendedor1 Is Nothing Then _Detalhe_Vendedor1 = New Detalhes_Sub_Tabela(Of Funcionarios)(S9DbContext.Conexao, "Codigo", "Nome", "Ordem_Cli_For")
+            If _Detalhe_Vendedor1 Is Nothing Then _Detalhe_Vendedor1 = New Detalhes_Sub_Tabela(Of Funcionarios)(S9DbContext.Conexao, "Codigo", "Apelido", "Ordem")
             Return _Detalhe_Vendedor1
         End Get
     End Property
 
     Public ReadOnly Property Detalhe_Vendedor2 As Detalhes_Sub_Tabela(Of Funcionarios)
         Get
-            If _Detalhe_Vendedor2 Is Nothing Then _Detalhe_Vendedor2 = New Detalhes_Sub_Tabela(Of Funcionarios)(S9DbContext.Conexao, "Codigo", "Nome", "Ordem_Cli_For")
+            If _Detalhe_Vendedor2 Is Nothing Then _Detalhe_Vendedor2 = New Detalhes_Sub_Tabela(Of Funcionarios)(S9DbContext.Conexao, "Codigo", "Apelido", "Ordem")
             Return _Detalhe_Vendedor2
         End Get
     End Property

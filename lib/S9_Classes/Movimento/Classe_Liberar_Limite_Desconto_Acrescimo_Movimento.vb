@@ -1,5 +1,6 @@
 Imports JaltaRio_Classe_Dados
 Imports S9_Classe_Dados
+Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
@@ -58,6 +59,12 @@ Public Class Classe_Liberar_Limite_Desconto_Acrescimo_Movimento
         End Set
     End Property
 
+    ''' <summary>The discount typed to be released for products (0: the products' limit stays as it is).</summary>
+    Public Property Valor_Desconto_Prod As Decimal
+
+    ''' <summary>The discount typed to be released for services (0: the services' limit stays as it is).</summary>
+    Public Property Valor_Desconto_Serv As Decimal
+
     ''' <summary>The products' limit of the employee who released (after Validar_Liberacao_Desconto).</summary>
     Public ReadOnly Property Novo_Valor_Desconto_Liberado_Prod As Decimal
         Get
@@ -73,16 +80,19 @@ Public Class Classe_Liberar_Limite_Desconto_Acrescimo_Movimento
     End Property
 
     ''' <summary>
-    ''' Checks the employee and his password (Classe_Liberar_Movimento.Validar) and gives his
-    ''' maximum discounts as the new limits.
+    ''' Checks the employee and his password (Classe_Liberar_Movimento.Validar) and gives the discounts typed as the
+    ''' new limits (a kind left at 0 keeps its limit). Campo_Incorreto ("Desconto Produto", "Desconto Serviço") for a
+    ''' discount above the employee's own maximum.
     ''' </summary>
     Public Sub Validar_Liberacao_Desconto()
         _Liberar.Senha_Funcionario = Senha_Funcionario
         _Liberar.Validar()
         With _Liberar.Controlador_Funcionario.Linha
-            _Novo_Valor_Desconto_Liberado_Prod = .Desconto_Maximo
-            _Novo_Valor_Desconto_Liberado_Serv = .Desconto_Maximo_Serv
+            If Valor_Desconto_Prod > .Desconto_Maximo Then Throw New Campo_Incorreto("Desconto Produto", "O funcionário pode liberar até " & .Desconto_Maximo & "% para produtos.")
+            If Valor_Desconto_Serv > .Desconto_Maximo_Serv Then Throw New Campo_Incorreto("Desconto Serviço", "O funcionário pode liberar até " & .Desconto_Maximo_Serv & "% para serviços.")
         End With
+        _Novo_Valor_Desconto_Liberado_Prod = If(Valor_Desconto_Prod = 0, Valor_Desconto_Liberado_Prod, Valor_Desconto_Prod)
+        _Novo_Valor_Desconto_Liberado_Serv = If(Valor_Desconto_Serv = 0, Valor_Desconto_Liberado_Serv, Valor_Desconto_Serv)
         Envia_Propriedade_Alterada("Novo_Valor_Desconto_Liberado_Prod")
         Envia_Propriedade_Alterada("Novo_Valor_Desconto_Liberado_Serv")
         RaiseEvent Concluiu_Liberacao_Limite_Desconto(_Novo_Valor_Desconto_Liberado_Prod, _Novo_Valor_Desconto_Liberado_Serv)

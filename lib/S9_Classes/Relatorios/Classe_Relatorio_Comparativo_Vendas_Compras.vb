@@ -23,6 +23,9 @@ Public Class Classe_Relatorio_Comparativo_Vendas_Compras
     ''' <summary>The months read by Gerar_Grafico that had movements.</summary>
     Public Property Lista As New List(Of Item_Relatorio_Comparativo_Vendas_Compras)
 
+    ''' <summary>The months offered, each by its number (Value) and its name (Display).</summary>
+    Public ReadOnly Property Lista_Meses As IList = Enumerable.Range(1, 12).Select(Function(M) New With {.Value = M, .Display = S9_Funcoes.Classe_Extenso.Mes_por_Extenso(M)}).ToList()
+
     Public Property Mes As Integer
         Get
             Return _Mes
