@@ -36,4 +36,42 @@ Public Class Cobranca_Manutencao_Testes
         Assert.Contains("4567", Servidor.Valores(Consulta).Values)
     End Sub
 
+    ''' <summary>
+    ''' The pending collection search's three views (pending, protests not received, protests to withdraw) each list the two
+    ''' accounts found, with their step, days late, value received and days since, and value updated with the branch's
+    ''' interest and fine; the grid's columns shown name members of the row, writable where bound two ways.
+    ''' </summary>
+    <Fact>
+    Public Sub Pendencias_Listam_Passo_Atraso_E_Valores_Das_Contas_Nas_Tres_Visoes()
+        For Each Coluna In XElement.Parse(Campos_Ligados_Testes.Fonte("Tela_Busca_Cobranca_Pendencias.xaml")).Descendants().
+                Where(Function(E) E.Attribute("Binding") IsNot Nothing AndAlso CStr(E.Attribute("Visibility")) <> "Hidden").Select(Function(E) CStr(E.Attribute("Binding")))
+            Dim Membro = GetType(View_Financeiro_Cobranca_Passos).GetProperty(Campos_Ligados_Testes.Caminho_Da_Ligacao(Coluna))
+            Assert.True(Membro IsNot Nothing AndAlso (Membro.CanWrite OrElse Not Coluna.Contains("Mode=TwoWay")), Coluna)
+        Next
+        Dim Hoje = Date.Today
+        Dim Passos = {New View_Financeiro_Cobranca_Passos With {.Ordem = 1, .Ordem_Conta = 10, .Valor_Base = 100D, .Data_Vencimento = Hoje.AddDays(-10), .Passo_Passos_Cobranca = "Ligação"},
+                      New View_Financeiro_Cobranca_Passos With {.Ordem = 2, .Ordem_Conta = 11, .Valor_Base = 50D, .Data_Vencimento = Hoje.AddDays(-30), .Passo_Passos_Cobranca = "Protesto"}}
+        Dim Contas = {New Financeiro_Contas With {.Ordem = 10}, New Financeiro_Contas With {.Ordem = 11, .Valor_Pago = 55D, .Data_Pagamento = Hoje.AddDays(-4)}}
+        For Each Visao In {Classe_Financeiro_Cobranca_Manutencao_Filtro.Enum_Tipo_Busca_Cobranca.Pendencia_Pago, Classe_Financeiro_Cobranca_Manutencao_Filtro.Enum_Tipo_Busca_Cobranca.Incluir_Protesto,
+                           Classe_Financeiro_Cobranca_Manutencao_Filtro.Enum_Tipo_Busca_Cobranca.Retirar_Protesto}
+            Dim Cobranca As Classe_Cobranca_Manutencao = Nothing
+            Consultas_Traduzidas_Testes.Servidor(
+                Sub()
+                    With CType(S9_Ambiente.Ambiente.Filial_Atual.Instancia, Filiais)
+                        .Financeiro_Juros = 0.1D
+                        .Financeiro_Multa = 2D
+                    End With
+                    Cobranca = New Classe_Cobranca_Manutencao
+                    Cobranca.Configurar_Filtro_Padrao(Visao)
+                    Cobranca.Pesquisar().Wait()
+                End Sub, New Dictionary(Of String, IEnumerable) From {{"View_Financeiro_Cobranca_Passos", Passos}, {"Financeiro_Contas", Contas}})
+            Dim Linhas = Cobranca.Lista_Resultados
+            Assert.Equal({"Ligação", "Protesto"}, Linhas.Select(Function(L) L.Nome_Passo_Cobranca))
+            Assert.Equal({10, 30}, Linhas.Select(Function(L) L.Dias_Atraso))
+            Assert.Equal({103D, 52.5D}, Linhas.Select(Function(L) L.Valor_Atualizado))
+            Assert.Equal({0D, 55D}, Linhas.Select(Function(L) L.Valor_Recebido))
+            Assert.Equal({0, 4}, Linhas.Select(Function(L) L.Dias_Recebido))
+        Next
+    End Sub
+
 End Class

@@ -1,3 +1,4 @@
+Imports System.ComponentModel.DataAnnotations.Schema
 Imports JaltaRio_Classe_Dados
 
 ''' <summary>
@@ -216,6 +217,40 @@ Public Class View_Financeiro_Cobranca_Passos
             If Not Data_Vencimento.HasValue Then Return 0
             Return Math.Max(0, CInt((Date.Today - Data_Vencimento.Value.Date).TotalDays))
         End Get
+    End Property
+
+    ''' <summary>What was received of the account, the days since it was received and its value updated to today, as the searches show them (not stored).</summary>
+    Private _Valor_Recebido As Decimal
+    <NotMapped>
+    Public Property Valor_Recebido As Decimal
+        Get
+            Return _Valor_Recebido
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Valor_Recebido, value)
+        End Set
+    End Property
+
+    Private _Dias_Recebido As Integer
+    <NotMapped>
+    Public Property Dias_Recebido As Integer
+        Get
+            Return _Dias_Recebido
+        End Get
+        Set(value As Integer)
+            SetProperty(_Dias_Recebido, value)
+        End Set
+    End Property
+
+    Private _Valor_Atualizado As Decimal
+    <NotMapped>
+    Public Property Valor_Atualizado As Decimal
+        Get
+            Return _Valor_Atualizado
+        End Get
+        Set(value As Decimal)
+            SetProperty(_Valor_Atualizado, value)
+        End Set
     End Property
 
 End Class

@@ -4,6 +4,7 @@ Imports S9_Ambiente
 Imports S9_Ambiente.Enumerador.Financeiro
 Imports S9_Classe_Dados
 Imports S9_Excecao.Excecoes.Validacao
+Imports S9_Funcoes.Funcoes.Financeiras_Matematicas
 Imports JaltaRio_Funcoes
 
 ''' <summary>
@@ -382,17 +383,39 @@ Public Class Classe_Cobranca_Manutencao
         If Combo IsNot Nothing Then Combo.ItemsSource = Filtro.Lista_Passos
     End Function
 
-    ''' <summary>Reads into Lista_Resultados the steps the filter selects (the step chosen in the combo, when given).</summary>
+    ''' <summary>Reads into Lista_Resultados the steps the filter selects (the step chosen in the combo, when given), with their accounts' values.</summary>
     Public Function Pesquisar(Optional ComboBox_Opcao_Combo_OK As Object = Nothing) As Task
         If ComboBox_Opcao_Combo_OK IsNot Nothing AndAlso TypeOf ComboBox_Opcao_Combo_OK.SelectedItem Is Grupos_Passos_Cobranca_Itens Then
             Filtro.Passo = CType(ComboBox_Opcao_Combo_OK.SelectedItem, Grupos_Passos_Cobranca_Itens).Ordem
         End If
         Return Task.Run(Sub()
                             Using Contexto = Conectar()
-                                Lista_Resultados = New ObservableCollection(Of View_Financeiro_Cobranca_Passos)(Filtro.Aplicar(Contexto).ToList())
+                                Dim Passos = Filtro.Aplicar(Contexto).ToList()
+                                Ler_Valores_Contas(Contexto, Passos)
+                                Lista_Resultados = New ObservableCollection(Of View_Financeiro_Cobranca_Passos)(Passos)
                             End Using
                         End Sub)
     End Function
+
+    ''' <summary>
+    ''' Gives each step what its account received and the days since (Valor_Recebido, Dias_Recebido), and its value
+    ''' updated to today with the current branch's interest and fine, as a receipt today would work them out.
+    ''' </summary>
+    Private Shared Sub Ler_Valores_Contas(Contexto As S9DbContext, Passos As List(Of View_Financeiro_Cobranca_Passos))
+        Dim Ordens = Passos.Select(Function(P) P.Ordem_Conta).Distinct().ToList()
+        Dim Contas = Contexto.Set(Of Financeiro_Contas)().AsNoTracking().Where(Function(C) Ordens.Contains(C.Ordem)).ToDictionary(Function(C) C.Ordem)
+        Dim Carencia = CInt(Classe_Formas_Recebimento_Pagamento_v2.Parametro_Filial("Financeiro_Carencia"))
+        Dim Taxa_Multa = Classe_Formas_Recebimento_Pagamento_v2.Parametro_Filial("Financeiro_Multa"), Taxa_Juros = Classe_Formas_Recebimento_Pagamento_v2.Parametro_Filial("Financeiro_Juros")
+        For Each Passo In Passos
+            Dim Desconto, Juros, Multa As Decimal
+            Calcular_Valores_Juros_Multa_Desconto_Novo(Passo.Valor_Base, Passo.Data_Vencimento, Date.Today, Desconto, Juros, Multa, Carencia, Taxa_Multa, Taxa_Juros, 0D, 0, False, True, True)
+            Passo.Valor_Atualizado = Passo.Valor_Base + Juros + Multa
+            Dim Conta As Financeiro_Contas = Nothing
+            If Not Contas.TryGetValue(Passo.Ordem_Conta, Conta) Then Continue For
+            Passo.Valor_Recebido = Conta.Valor_Pago
+            If Conta.Data_Pagamento.HasValue Then Passo.Dias_Recebido = CInt((Date.Today - Conta.Data_Pagamento.Value.Date).TotalDays)
+        Next
+    End Sub
 
 #End Region
 

@@ -448,7 +448,8 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
         End Set
     End Property
 
-    Private Shared Function Parametro_Filial(Nome As String) As Decimal
+    ''' <summary>The current branch's setting Nome (its interest, fine and grace period: Financeiro_Juros ...), 0 when none.</summary>
+    Friend Shared Function Parametro_Filial(Nome As String) As Decimal
         Dim Filial = Ambiente.Filial_Atual.Instancia
         If Filial Is Nothing Then Return 0
         Dim Propriedade = Filial.GetType().GetProperty(Nome)
