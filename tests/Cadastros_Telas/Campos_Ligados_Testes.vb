@@ -107,14 +107,19 @@ Public Class Campos_Ligados_Testes
         Ligados("Tela_Email_Manutencao", GetType(Classe_Emails_Enviados), "", "DataGrid_Emails")
         Ligados("UC_Classes_Impostos_Busca_Operacoes_Relacionadas", GetType(Classe_Classe_Imposto_Operacao), "Controlador_Operacoes.", "Lista_Operacoes")
         Ligados("Tela_Financeiro_Recibo_Varias_Contas", GetType(Classe_Financeiro_Recibos_Varias_Contas), "", "Filial_Busca", "Filial_Nome", "Cliente_Busca", "Cliente_Nome")
+        Ligados("UC_Movimento_Importar_XML_Vendedores", GetType(Classe_Importacao_XML), "", "Vendedor1_Busca", "Vendedor1_Nome_Busca", "Vendedor2_Busca", "Vendedor2_Nome_Busca")
+        Ligados("Tela_Rel_Comparativo_Vendas_Compras", GetType(Classe_Relatorio_Comparativo_Vendas_Compras), "", "cboMes", "cboAno")
+        Ligados("UC_Movimento_Descontos_Acrescimos_Adm", GetType(Classe_Liberar_Limite_Desconto_Acrescimo_Movimento), "", "Desconto_Prod", "Desconto_Serv")
     End Sub
 
     ''' <summary>
     ''' Bindings left naming members nothing has, as nothing reads what they would hold, by screen: the receipt's "Incluir contas
-    ''' pendentes" and its print buttons' lock, the bank account's slip configuration, bank use and extra field.
+    ''' pendentes" and its print buttons' lock, the bank account's slip configuration, bank use and extra field, the XML
+    ''' import's sellers' Cadastro_Selecionado (a box property nothing reads).
     ''' </summary>
     Private Shared ReadOnly Sem_Leitor As New Dictionary(Of String, String()) From {
         {"Tela_Financeiro_Recibo_Varias_Contas", {"Incluir_Documentos_Sem_Previsao", "Bloquear_Botoes_Imprimir"}},
+        {"UC_Movimento_Importar_XML_Vendedores", {"Detalhe_Vendedor1.Cadastro_Selecionado", "Detalhe_Vendedor2.Cadastro_Selecionado"}},
         {"UC_Contas_Bancarias_Boleto", {"Detalhe_Selecionado.Detalhe_Conta_Bancaria_Boleto", "Detalhe_Selecionado.Campo8", "Detalhe_Selecionado.Campo10"}}}
 
     ''' <summary>
@@ -129,6 +134,35 @@ Public Class Campos_Ligados_Testes
         Dim Meses = Cheques.Tipos_De_Intervalo.Cast(Of Object)().Single(Function(I) CStr(Valor(I, CStr(Combo.Attribute("DisplayMemberPath")))) = "Meses")
         Cheques.Tipo_Intervalo = CType(Valor(Meses, CStr(Combo.Attribute("SelectedValuePath"))), Unidade_Medida_Intervalo)
         Assert.Equal(Unidade_Medida_Intervalo.Meses, Cheques.Tipo_Intervalo)
+    End Sub
+
+    ''' <summary>
+    ''' The receipt cheques panel's count and interval boxes hand what is typed (the Decimal of a numeric box) in the type of
+    ''' the members they bind, as Regras_Numericas.No_Tipo_De gives it back: 3 typed are launched as 3 cheques a month apart,
+    ''' then 2 typed every 15 days as 2.
+    ''' </summary>
+    <Fact>
+    Public Sub Cheques_Recebidos_Digitados_Chegam_Na_Quantidade_E_No_Intervalo()
+        Dim Cheques As New Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2(Pagar_Receber.Receber)
+        Cheques.Detalhe_Banco.Desabilita_Buscas = True
+        Cheques.Detalhe_Banco.Valor_Salvar = 7
+        Dim Digitar = Sub(Caixa As String, Valor As Decimal)
+                          Dim Membro = Propriedade(Cheques, Caminho("UC_Rec_Cheques_v2", Caixa, "Value"))
+                          Membro.SetValue(Cheques, JaltaRioControls.Regras_Numericas.No_Tipo_De(Valor, Membro.GetValue(Cheques)))
+                      End Sub
+        For Each Lancamento In {(Qtde:=3D, Intervalo:=1D, Unidade:=Unidade_Medida_Intervalo.Meses, Fim:=New Date(2026, 3, 10)),
+                                (Qtde:=2D, Intervalo:=15D, Unidade:=Unidade_Medida_Intervalo.Dias, Fim:=New Date(2026, 1, 25))}
+            Cheques.Lista_Formas_Contas.Clear()
+            Cheques.Valor = 90D
+            Cheques.Codigo_Cheque = "1"
+            Cheques.Data_Inicial = New Date(2026, 1, 10)
+            Cheques.Tipo_Intervalo = Lancamento.Unidade
+            Digitar("TextBox_Quantidade_Parcelas", Lancamento.Qtde)
+            Digitar("TextBox_Intervalo", Lancamento.Intervalo)
+            Cheques.Adicionar_Cheque()
+            Assert.Equal(CInt(Lancamento.Qtde), Cheques.Lista_Formas_Contas.Count)
+            Assert.Equal(Lancamento.Fim, Cheques.Lista_Formas_Contas.Last().Data_Vencimento.Value)
+        Next
     End Sub
 
     ''' <summary>
@@ -206,7 +240,7 @@ Public Class Campos_Ligados_Testes
     End Function
 
     ''' <summary>The path of a binding ("{Binding Caminho, ...}" or "{Binding ..., Path=Caminho}"; "" when none).</summary>
-    Private Shared Function Caminho_Da_Ligacao(Valor As String) As String
+    Friend Shared Function Caminho_Da_Ligacao(Valor As String) As String
         Dim Achado = Regex.Match(If(Valor, ""), "^\{Binding (?:Path=)?([\w.]+)\s*[,}]|[{,]\s*Path=([\w.]+)")
         Return Achado.Groups(1).Value & Achado.Groups(2).Value
     End Function
