@@ -53,7 +53,7 @@ Public Class Classe_Adicionar_Funcionarios
         Dim Escolhidos = Lista_Funcionarios_Adicionados.Select(Function(F) F.Ordem).ToList()
         Dim Encontrados As List(Of S9_Classe_Dados.Funcionarios)
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
-            Encontrados = Classe_Funcionarios.Filtrar(Contexto.Set(Of S9_Classe_Dados.Funcionarios)().AsNoTracking(), Texto, Controlador_Filtro).
+            Encontrados = Classe_Funcionarios.Filtrar(Contexto.Set(Of S9_Classe_Dados.Funcionarios)().AsNoTracking(), Contexto.Set(Of Funcionarios_Filiais)(), Texto, Controlador_Filtro).
                 Where(Function(F) Not Escolhidos.Contains(F.Ordem)).ToList()
         End Using
         Substituir(Funcionarios, Encontrados)

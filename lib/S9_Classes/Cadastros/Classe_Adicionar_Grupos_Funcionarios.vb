@@ -58,7 +58,7 @@ Public Class Classe_Adicionar_Grupos_Funcionarios
         Dim Membros As List(Of Funcionarios)
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Ordens = Contexto.Set(Of Funcionarios_Grupos)().Where(Function(M) Ordens_Grupos.Contains(M.Ordem_Grupo)).Select(Function(M) M.Ordem_Funcionario)
-            Membros = Classe_Funcionarios.Filtrar(Contexto.Set(Of Funcionarios)().AsNoTracking().Where(Function(F) Ordens.Contains(F.Ordem)), "", Controlador_Filtro).ToList()
+            Membros = Classe_Funcionarios.Filtrar(Contexto.Set(Of Funcionarios)().AsNoTracking().Where(Function(F) Ordens.Contains(F.Ordem)), Contexto.Set(Of Funcionarios_Filiais)(), "", Controlador_Filtro).ToList()
         End Using
         Classe_Adicionar_Funcionarios.Executar_Na_Tela(_Contexto_Tela, Sub()
                                                            For Each Membro In Membros

@@ -73,11 +73,7 @@ Public Class Classe_Funcionarios
     End Sub
 
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
-        Dim Linhas As IQueryable(Of Funcionarios) = Contexto_Pesquisa.Set(Of Funcionarios)()
-        ' The branch chosen lists the employees who may log into it, as the employees report does.
-        Dim Filial = Classe_Configuracoes_Filtros_Movimento.Ordem_Detalhe(Controlador_Filtro.Detalhe_Filial)
-        If Filial <> 0 Then Linhas = Classe_Funcionarios_Relatorio.Escolher(Linhas, Contexto_Pesquisa.Set(Of Funcionarios_Filiais)(), 0, Filial, 0, 0, 0, 0)
-        Dim Consulta = Filtrar(Linhas, _Texto_Pesquisa, Controlador_Filtro, Id_Gerente)
+        Dim Consulta = Filtrar(Contexto_Pesquisa.Set(Of Funcionarios)(), Contexto_Pesquisa.Set(Of Funcionarios_Filiais)(), _Texto_Pesquisa, Controlador_Filtro, Id_Gerente)
         If Nao_Pesquisar_Atual AndAlso Ambiente.Usuario_Atual.Instancia IsNot Nothing Then
             Dim Atual = CInt(Ambiente.Usuario_Atual.Instancia.Ordem)
             Consulta = Consulta.Where(Function(F) F.Ordem <> Atual)
@@ -87,9 +83,13 @@ Public Class Classe_Funcionarios
         Return Consulta.AsEnumerable().Where(Pesquisa_Filtro_Obrigatorio).ToList().AsQueryable()
     End Function
 
-    ''' <summary>The rows of Consulta that hold Texto and meet the filters, in name order.</summary>
-    Public Shared Function Filtrar(Consulta As IQueryable(Of Funcionarios), Texto As String, Filtro As Classe_Configuracoes_Filtros_Funcionarios, Optional Somente_Gerentes As Boolean = False) As IQueryable(Of Funcionarios)
+    ''' <summary>The rows of Consulta that hold Texto and meet the filters (the branch's by the branches they may log into, Filiais), in name order.</summary>
+    Public Shared Function Filtrar(Consulta As IQueryable(Of Funcionarios), Filiais As IQueryable(Of Funcionarios_Filiais), Texto As String, Filtro As Classe_Configuracoes_Filtros_Funcionarios, Optional Somente_Gerentes As Boolean = False) As IQueryable(Of Funcionarios)
         If Somente_Gerentes Then Consulta = Consulta.Where(Function(F) F.Superusuario)
+
+        ' The branch chosen lists the employees who may log into it, as the employees report does.
+        Dim Filial = Classe_Configuracoes_Filtros_Movimento.Ordem_Detalhe(Filtro.Detalhe_Filial)
+        If Filial <> 0 Then Consulta = Classe_Funcionarios_Relatorio.Escolher(Consulta, Filiais, 0, Filial, 0, 0, 0, 0)
 
         If Not Filtro.Todos_Vendedor_Tecnico Then
             If Filtro.Vendedor_Tecnico Then
