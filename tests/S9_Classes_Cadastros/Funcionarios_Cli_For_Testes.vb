@@ -18,4 +18,20 @@ Public Class Funcionarios_Cli_For_Testes
         Assert.Null(Controlador.Detalhe_Cli_For.Valor_Salvar)
     End Sub
 
+    ''' <summary>
+    ''' An employee made a supplier and a branch made a customer are written in the current branch, so a customer search
+    ''' limited to it lists them.
+    ''' </summary>
+    <Fact>
+    Public Sub Fornecedor_Do_Funcionario_E_Cliente_Da_Filial_Sao_Gravados_Na_Filial_Atual()
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Call New Classe_Cli_For(True).Gravar_Funcionario_Cli_For(New Funcionarios With {.Nome = "Ana"}, False, 0)
+                Call New Classe_Cli_For().Gravar_Filial_Cli_For(New Filiais With {.Nome = "Loja 2"}, False, 0)
+            End Sub)
+        Dim Gravados = Servidor.Valores.Where(Function(V, I) Servidor.Comandos(I).StartsWith("INSERT [dbo].[Cli_For](")).ToList()
+        Assert.Equal({"Ana", "Loja 2"}, Gravados.Select(Function(V) V("Nome")))
+        Assert.All(Gravados, Sub(V) Assert.Equal(3, V("Ordem_Filial")))
+    End Sub
+
 End Class

@@ -810,6 +810,8 @@ Public Class Classe_Cli_For
         Nova_Linha()
         Linha.Tipo = Tipo
         Preencher(Linha)
+        ' Gravar_Linha writes the branch of the branch box, which no screen of these records fills: the current branch.
+        Detalhe_Filial.Valor_Salvar = Ambiente.Filial_Atual.Instancia.Ordem
         Dim Faixa = Configuracao.Faixa_Codigo(Tipo)
         If Informar_Codigo Then
             If Codigo <= 0 Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Código", "Informe o código do cadastro.")
