@@ -30,12 +30,19 @@ Public Class Hub_Entrada_Encomendas_Testes
     End Sub
 
     <Fact>
-    Public Sub Pedidos_De_Compra_Um_Por_Fornecedor_E_Sem_Fornecedor_Fica_De_Fora()
+    Public Sub Pedidos_De_Compra_Um_Por_Fornecedor_E_Sem_Fornecedor_Ou_Coberta_Pelo_Estoque_Fica_De_Fora()
+        ' Orders 5 and 6: the stock run reserved them 3 of 3 and 1 of 4; only what the stock does not cover is bought.
         Dim Encomendas = {New Encomendas With {.Ordem = 1, .Ordem_Fornecedor = 7}, New Encomendas With {.Ordem = 2, .Ordem_Fornecedor = 0},
-                          New Encomendas With {.Ordem = 3, .Ordem_Fornecedor = 7}, New Encomendas With {.Ordem = 4, .Ordem_Fornecedor = 9}}
+                          New Encomendas With {.Ordem = 3, .Ordem_Fornecedor = 7}, New Encomendas With {.Ordem = 4, .Ordem_Fornecedor = 9},
+                          New Encomendas With {.Ordem = 5, .Ordem_Fornecedor = 7, .Quantidade = 3, .Reservado = True, .Quantidade_Disponivel = 3},
+                          New Encomendas With {.Ordem = 6, .Ordem_Fornecedor = 7, .Quantidade = 4, .Reservado = True, .Quantidade_Disponivel = 1}}
         Dim Grupos = Classe_Movimento_Encomendas_Pedido_Compra.Agrupar_Por_Fornecedor(Encomendas)
         Assert.Equal(2, Grupos.Count)
-        Assert.Equal({1, 3}, Grupos.First(Function(G) G.Key = 7).Select(Function(E) E.Ordem).ToArray())
+        Assert.Equal({1, 3, 6}, Grupos.First(Function(G) G.Key = 7).Select(Function(E) E.Ordem).ToArray())
+        ' Nor are the orders the stock covers listed to be bought.
+        Dim Consulta = Consultas_Traduzidas_Testes.Comandos(Sub() Call New Classe_Movimento_Encomendas_Pedido_Compra().Consulta_Encomendas()).
+            Single(Function(C) C.Contains("FROM [dbo].[Encomendas]"))
+        Assert.Contains("[Quantidade_Disponivel] >= [Extent1].[Quantidade]", Consulta)
     End Sub
 
     <Fact>

@@ -273,7 +273,7 @@ Public Class Classe_Movimento_Encomendas
     Public Property Ordem_Tamanho_Busca As Integer
     ''' <summary>The situation searched (a code of Situacao_Encomenda; "" any).</summary>
     Public Property Situacao_Busca As String = ""
-    ''' <summary>Only the orders not yet in a purchase order.</summary>
+    ''' <summary>Only the orders not yet in a purchase order whose quantity the stock reserved for them does not cover.</summary>
     Public Property Somente_Sem_Pedido_Busca As Boolean
 #End Region
 
@@ -466,7 +466,7 @@ Public Class Classe_Movimento_Encomendas
             (Cli_For = 0 OrElse E.Ordem_Cli_For = Cli_For) AndAlso (Fornecedor = 0 OrElse E.Ordem_Fornecedor = Fornecedor) AndAlso
             (Sequencia = 0 OrElse E.Sequencia = Sequencia) AndAlso (Produto = 0 OrElse E.Ordem_Prod_Serv = Produto) AndAlso
             (Cor = 0 OrElse E.Ordem_Cor = Cor) AndAlso (Tamanho = 0 OrElse E.Ordem_Tamanho = Tamanho) AndAlso
-            (Situacao_Filtro = "" OrElse E.Situacao = Situacao_Filtro) AndAlso (Not Sem_Pedido OrElse E.Ordem_Movimento_Pedido = 0))
+            (Situacao_Filtro = "" OrElse E.Situacao = Situacao_Filtro) AndAlso (Not Sem_Pedido OrElse (E.Ordem_Movimento_Pedido = 0 AndAlso Not (E.Reservado AndAlso E.Quantidade_Disponivel >= E.Quantidade))))
         If Data IsNot Nothing Then
             Dim Dia = Data.Value.Date, Seguinte = Data.Value.Date.AddDays(1)
             Consulta = Consulta.Where(Function(E) E.Data >= Dia AndAlso E.Data < Seguinte)

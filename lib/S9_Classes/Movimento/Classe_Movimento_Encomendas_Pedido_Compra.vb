@@ -44,7 +44,7 @@ Public Class Classe_Movimento_Encomendas_Pedido_Compra
     Public Property Lista_Movimento_Encomenda As New List(Of Classe_Movimento_Entrada_Tela_Entrada)
 
 #Region "Consulta e geração"
-    ''' <summary>Lists the branch's (and supplier's) pending orders not yet in a purchase order; Pesquisa_Concluida tells the screen.</summary>
+    ''' <summary>Lists the branch's (and supplier's) pending orders not yet in a purchase order nor covered by their stock; Pesquisa_Concluida tells the screen.</summary>
     Public Sub Consulta_Encomendas()
         With Controlador_Encomenda
             .Detalhe_Filial_Busca.Valor_Salvar = Detalhe_Filial.Valor_Salvar
@@ -148,9 +148,9 @@ Public Class Classe_Movimento_Encomendas_Pedido_Compra
         Return Pedidos
     End Function
 
-    ''' <summary>The orders with a supplier, grouped by it (the key is the supplier's Ordem).</summary>
+    ''' <summary>The orders with a supplier and something the stock reserved for them does not cover, grouped by supplier (the key is its Ordem).</summary>
     Public Shared Function Agrupar_Por_Fornecedor(Encomendas As IEnumerable(Of Encomendas)) As List(Of IGrouping(Of Integer, Encomendas))
-        Return Encomendas.Where(Function(E) E.Ordem_Fornecedor <> 0).GroupBy(Function(E) E.Ordem_Fornecedor).ToList()
+        Return Encomendas.Where(Function(E) E.Ordem_Fornecedor <> 0 AndAlso Not (E.Reservado AndAlso E.Quantidade_Disponivel >= E.Quantidade)).GroupBy(Function(E) E.Ordem_Fornecedor).ToList()
     End Function
 #End Region
 
