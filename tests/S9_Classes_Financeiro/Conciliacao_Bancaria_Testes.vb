@@ -37,4 +37,16 @@ Public Class Conciliacao_Bancaria_Testes
         Assert.Equal({1, 2}, Juntos.Select(Function(L) L.Ordem))
     End Sub
 
+    ''' <summary>
+    ''' A statement line posted from the reconciliation is written reconciled: the statement read again (Confirmar again,
+    ''' or the next statement holding it) pairs the line with that entry and offers nothing to post.
+    ''' </summary>
+    <Fact>
+    Public Sub Linha_Lancada_Pela_Conciliacao_Casa_Com_O_Seu_Lancamento_Ao_Ler_O_Extrato_De_Novo()
+        Dim Lancada As New Nexx_Lanca_Bancario_Tela With {.Ordem = 5, .Valor_Lancamento = 150.5D, .Numero_Documento = "123", .Consolidado = True, .Lancado = True}
+        Dim Juntos = Classe_Nexxera.Casar({Lancada}, {New Nexx_Lanc_Bancario With {.Valor = 150.5D, .Numero_Documento = "123"}})
+
+        Assert.Equal({5}, Juntos.Select(Function(L) L.Ordem))
+    End Sub
+
 End Class

@@ -82,18 +82,23 @@ Public Class Classe_Nexxera
     End Function
 
     ''' <summary>
-    ''' Each statement line takes the first recorded entry not yet reconciled with the same value and, when both carry a
-    ''' document, the same document: that entry becomes Consolidado. A statement line with none is added as a line to
-    ''' post (not Lancado). The recorded entries come first, then the lines to post.
+    ''' Each statement line takes the first recorded entry it has not paired yet with the same value and, when both carry
+    ''' a document, the same document, one not yet reconciled first, else one reconciled before (a line posted from a
+    ''' statement is written reconciled, and the statement may be read again): that entry becomes Consolidado. A
+    ''' statement line with none is added as a line to post (not Lancado). The recorded entries come first, then the
+    ''' lines to post.
     ''' </summary>
     Public Shared Function Casar(Gravados As IEnumerable(Of Nexx_Lanca_Bancario_Tela), Extrato As IEnumerable(Of Nexx_Lanc_Bancario)) As ObservableCollection(Of Nexx_Lanca_Bancario_Tela)
         Dim Resultado As New ObservableCollection(Of Nexx_Lanca_Bancario_Tela)(If(Gravados, Enumerable.Empty(Of Nexx_Lanca_Bancario_Tela)()))
         Dim A_Lancar As New List(Of Nexx_Lanca_Bancario_Tela)
+        Dim Casados As New HashSet(Of Nexx_Lanca_Bancario_Tela)
         For Each Linha In If(Extrato, Enumerable.Empty(Of Nexx_Lanc_Bancario)())
             Dim Documento = If(Linha.Numero_Documento, "").Trim()
-            Dim Par = Resultado.FirstOrDefault(Function(G) Not G.Consolidado AndAlso G.Valor_Lancamento = Linha.Valor AndAlso
-                                                          (Documento = "" OrElse String.IsNullOrWhiteSpace(G.Numero_Documento) OrElse G.Numero_Documento.Trim() = Documento))
+            Dim Par = Resultado.Where(Function(G) Not Casados.Contains(G) AndAlso G.Valor_Lancamento = Linha.Valor AndAlso
+                                                 (Documento = "" OrElse String.IsNullOrWhiteSpace(G.Numero_Documento) OrElse G.Numero_Documento.Trim() = Documento)).
+                OrderBy(Function(G) G.Consolidado).FirstOrDefault()
             If Par IsNot Nothing Then
+                Casados.Add(Par)
                 Par.Consolidado = True
             Else
                 A_Lancar.Add(New Nexx_Lanca_Bancario_Tela With {.Data_Lancamento = Linha.Data_Lancamento, .Numero_Documento = Documento,
