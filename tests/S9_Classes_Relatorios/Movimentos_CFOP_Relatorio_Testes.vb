@@ -36,4 +36,24 @@ Public Class Movimentos_CFOP_Relatorio_Testes
         Assert.Equal({"1102 1 1 50", "5102 1 1 100"}, Texto(Relatorio.Totalizar(Relatorio.Escolher(Itens))))
     End Sub
 
+    ''' <summary>
+    ''' The sales and entries keep each item's CFOP by its key (Ordem_CFOP_Prod_NF, else Ordem_CFOP_Serv_NF), as the tax
+    ''' class gives it, and never its code: the report reads the keys and names the CFOPs from their register.
+    ''' </summary>
+    <Fact>
+    Public Sub CFOP_Dos_Itens_E_Lido_Pela_Chave_Que_A_Gravacao_Guarda()
+        Dim Comandos = Consultas_Traduzidas_Testes.Comandos(
+            Sub()
+                Dim Relatorio As New Classe_Movimentos_CFOP_Relatorio(Tipo_Relatorio_Movimento_Tipo_Movimento.Saida)
+                Relatorio.Detalhe_Filial.Desabilita_Buscas = True
+                Relatorio.Detalhe_Filial.Valor_Salvar = 3
+                Relatorio.Pesquisar_Movimentos()
+            End Sub)
+        Dim Itens = Comandos.Single(Function(C) C.Contains("[dbo].[View_Movimento_Prod_Serv]"))
+        Assert.Contains("[Ordem_CFOP_Prod_NF]", Itens)
+        Assert.Contains("[Ordem_CFOP_Serv_NF]", Itens)
+        Assert.DoesNotContain("[Codigo_CFOP_Prod_NF]", Itens)
+        Assert.Contains(Comandos, Function(C) C.Contains("FROM [dbo].[CFOP]"))
+    End Sub
+
 End Class

@@ -188,4 +188,28 @@ Public Class Relatorios_Testes
         Assert.Equal("3 - Rui", Linhas(0).Vendedor)
     End Sub
 
+    ''' <summary>
+    ''' Quotes are exits of the kind Orcamento, no sales: the profitability, discount and CFOP reports of sales read the
+    ''' exits less those of that kind.
+    ''' </summary>
+    <Fact>
+    Public Sub Relatorios_De_Vendas_Deixam_Os_Orcamentos_De_Fora()
+        Dim Orcamento = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Saida.Orcamento))
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Lucratividade As New Classe_Lucratividade_Venda_Relatorio With {.Ordem_Tabela = 1}
+                Dim CFOP As New Classe_Movimentos_CFOP_Relatorio(S9_Ambiente.Enumerador.Relatorios.Tipo_Relatorio_Movimento_Tipo_Movimento.Saida)
+                For Each Filial In {Lucratividade.Detalhe_Filial, CFOP.Detalhe_Filial}
+                    Filial.Desabilita_Buscas = True
+                    Filial.Valor_Salvar = 3
+                Next
+                Lucratividade.Pesquisar()
+                Call New Classe_Vendas_Desconto_Relatorio().Pesquisar_Vendas_Desconto()
+                CFOP.Pesquisar_Movimentos()
+            End Sub)
+        Dim Leituras = Servidor.Valores.Where(Function(V, I) Servidor.Comandos(I).Contains("[dbo].[Movimento] AS")).ToList()
+        Assert.Equal(3, Leituras.Count)
+        Assert.All(Leituras, Sub(V) Assert.Contains(Orcamento, V.Values))
+    End Sub
+
 End Class

@@ -105,7 +105,7 @@ Public Class Classe_Acompanhamento_Venda_Relatorio
                 Dim Custos = Contexto.Set(Of Prod_Serv_Filial)().Where(Function(F) F.Ordem_Filial = Filial)
                 Dim Precos = Contexto.Set(Of Prod_Serv_Precos)().Where(Function(T) T.Ordem_Tabela_Preco = Tabela)
                 Dim Itens = (From I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking()
-                             Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
+                             Join M In Sem_Orcamentos(Contexto.Set(Of Movimento)()) On I.Ordem_Movimento Equals M.Ordem
                              Join P In Contexto.Set(Of Prod_Serv)() On I.Ordem_Prod_Serv Equals CType(P.Ordem, Integer?)
                              Where M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso Not I.Linha_Excluida AndAlso
                                    M.Ordem_Filial = Filial AndAlso M.Data >= Inicio AndAlso M.Data < Fim AndAlso

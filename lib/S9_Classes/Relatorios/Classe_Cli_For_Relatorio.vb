@@ -133,7 +133,7 @@ Public Class Classe_Cli_For_Relatorio
             Dim Fisica = If(Fisica_Juridica = "Física", "F", If(Fisica_Juridica = "Jurídica", "J", ""))
             Dim Compra_Inicio = Data_Compraram_Inicial, Compra_Fim = If(Data_Compraram_Final.HasValue, Data_Compraram_Final.Value.Date.AddDays(1), CType(Nothing, Date?))
             Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
-                Dim Saidas = Contexto.Set(Of Movimento)().Where(Function(M) M.Entrada_Saida = Saida AndAlso Not M.Apagado)
+                Dim Saidas = Sem_Orcamentos(Contexto.Set(Of Movimento)()).Where(Function(M) M.Entrada_Saida = Saida AndAlso Not M.Apagado)
                 Dim Consulta = Contexto.Set(Of Cli_For)().AsNoTracking().Where(Function(C) C.Tipo = Tipo)
                 If Cadastro <> 0 Then Consulta = Consulta.Where(Function(C) C.Ordem = Cadastro)
                 If Atividade = "Ativos" Then Consulta = Consulta.Where(Function(C) C.Status <> 0)

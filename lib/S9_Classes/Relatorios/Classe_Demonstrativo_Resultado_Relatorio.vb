@@ -191,7 +191,7 @@ Public Class Classe_Demonstrativo_Resultado_Relatorio
     Protected Function Resultado_Periodo(Contexto As S9DbContext, Periodo As String, Inicio As Date, Fim As Date) As List(Of Linha_Demonstrativo_Resultado)
         Dim Filial = Ordem(Detalhe_Filial)
         Dim Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Saida))
-        Dim Vendas = Contexto.Set(Of Movimento)().AsNoTracking().
+        Dim Vendas = Sem_Orcamentos(Contexto.Set(Of Movimento)().AsNoTracking()).
             Where(Function(M) M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso
                               M.Ordem_Filial = Filial AndAlso M.Data >= Inicio AndAlso M.Data < Fim)
         Dim Receita = If(Vendas.Sum(Function(M) CType(M.Preco_Final_Somado, Decimal?)), 0D)

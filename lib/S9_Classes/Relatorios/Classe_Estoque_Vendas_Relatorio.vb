@@ -120,7 +120,7 @@ Public Class Classe_Estoque_Vendas_Relatorio
         Dim Ordens_Tamanhos = Tamanhos_Selecionados.Select(Function(T) T.Ordem).ToList()
 
         Dim Do_Periodo = (From I In Itens
-                          Join M In Movimentos On I.Ordem_Movimento Equals M.Ordem
+                          Join M In Sem_Orcamentos(Movimentos) On I.Ordem_Movimento Equals M.Ordem
                           Where Not I.Linha_Excluida AndAlso M.Ordem_Filial = Filial AndAlso I.Ordem_Prod_Serv.HasValue AndAlso
                                 Ordens_Cores.Contains(I.Ordem_Cor) AndAlso Ordens_Tamanhos.Contains(I.Ordem_Tamanho)
                           Select Produto = I.Ordem_Prod_Serv.Value, I.Ordem_Cor, I.Ordem_Tamanho, I.Quantidade, I.Estoque_Efetivado,

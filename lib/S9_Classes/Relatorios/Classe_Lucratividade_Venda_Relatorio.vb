@@ -129,7 +129,7 @@ Public Class Classe_Lucratividade_Venda_Relatorio
                 Dim Custos = Contexto.Set(Of Prod_Serv_Filial)().Where(Function(F) F.Ordem_Filial = Filial)
                 Dim Precos = Contexto.Set(Of Prod_Serv_Precos)().Where(Function(P) P.Ordem_Tabela_Preco = Tabela)
                 Dim Itens = (From I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking()
-                             Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
+                             Join M In Sem_Orcamentos(Contexto.Set(Of Movimento)()) On I.Ordem_Movimento Equals M.Ordem
                              Group Join C In Contexto.Set(Of Cli_For)() On M.Ordem_Cli_For Equals C.Ordem Into Clientes = Group
                              From C In Clientes.DefaultIfEmpty()
                              Group Join V In Contexto.Set(Of Funcionarios)() On M.Ordem_Vendedor1 Equals V.Ordem Into Vendedores = Group

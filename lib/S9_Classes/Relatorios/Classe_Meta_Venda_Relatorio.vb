@@ -171,7 +171,7 @@ Public Class Classe_Meta_Venda_Relatorio
             Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
                 Dim Metas = Contexto.Set(Of View_Meta_Funcionarios)().AsNoTracking().
                     Where(Function(M) M.Ordem_Meta = Ordem_Meta AndAlso (Vendedor = 0 OrElse M.Ordem_Funcionario = Vendedor)).ToList()
-                Dim Vendas = Contexto.Set(Of Movimento)().AsNoTracking().
+                Dim Vendas = Sem_Orcamentos(Contexto.Set(Of Movimento)().AsNoTracking()).
                     Where(Function(M) M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso M.Ordem_Filial = Filial AndAlso
                                       M.Data >= De AndAlso M.Data < Ate).
                     GroupBy(Function(M) M.Ordem_Vendedor1).Select(Function(G) New With {.Vendedor = G.Key, .Total = G.Sum(Function(M) M.Preco_Final_Somado)}).

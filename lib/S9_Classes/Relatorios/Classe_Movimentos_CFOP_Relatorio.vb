@@ -127,7 +127,7 @@ Public Class Classe_Movimentos_CFOP_Relatorio
         Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Documentos = Contexto.Set(Of Movimento_Documentos_Fiscais)().AsNoTracking()
             Dim Com_Nota_No_Periodo = Documentos.Where(Function(D) D.Data_Emissao >= Inicio AndAlso D.Data_Emissao < Fim).Select(Function(D) D.Ordem_Movimento)
-            Dim Lidos = (From M In Contexto.Set(Of Movimento)().AsNoTracking()
+            Dim Lidos = (From M In Sem_Orcamentos(Contexto.Set(Of Movimento)().AsNoTracking())
                          Join I In Contexto.Set(Of View_Movimento_Prod_Serv)() On I.Ordem_Movimento Equals M.Ordem
                          Group Join C In Contexto.Set(Of Cli_For)() On M.Ordem_Cli_For Equals C.Ordem Into Pessoas = Group
                          From C In Pessoas.DefaultIfEmpty()
@@ -136,21 +136,24 @@ Public Class Classe_Movimentos_CFOP_Relatorio
                                ((M.Data >= Inicio AndAlso M.Data < Fim) OrElse Com_Nota_No_Periodo.Contains(M.Ordem))
                          Select M.Ordem, M.Sequencia, M.Data, M.Efetivado_Estoque, M.Desefetivado_Estoque, M.Efetivado_Financeiro, Nome = C.Nome,
                                 I.Codigo, Produto = I.Nome, I.Quantidade, I.Preco_Total_Com_Desconto,
-                                I.Codigo_CFOP_Prod_NF, I.Nome_CFOP_Prod_NF, I.Codigo_CFOP_Serv_NF, I.Nome_CFOP_Serv_NF, I.CFOP_NF).ToList()
+                                I.Ordem_CFOP_Prod_NF, I.Ordem_CFOP_Serv_NF, I.CFOP_NF).ToList()
             Dim Ordens = Lidos.Select(Function(L) L.Ordem).Distinct().ToList()
             Dim Notas = Documentos.Where(Function(D) Ordens.Contains(D.Ordem_Movimento)).ToList().
                 GroupBy(Function(D) D.Ordem_Movimento).
                 ToDictionary(Function(G) G.Key, Function(G) If(G.FirstOrDefault(Function(D) Not D.Documento_Cancelado), G.First()))
-            Dim Nomes_CFOP = Contexto.Set(Of CFOP)().AsNoTracking().ToList().GroupBy(Function(F) F.Codigo).ToDictionary(Function(G) G.Key, Function(G) G.First().Nome)
+            Dim CFOPs = Contexto.Set(Of CFOP)().AsNoTracking().ToList()
+            Dim Nomes_CFOP = CFOPs.GroupBy(Function(F) F.Codigo).ToDictionary(Function(G) G.Key, Function(G) G.First().Nome)
+            ' The items keep their CFOP by its key (Ordem_CFOP_Prod_NF, else Ordem_CFOP_Serv_NF), as the tax class gives it.
+            Dim Por_Ordem = CFOPs.ToDictionary(Function(F) F.Ordem)
             Return Lidos.Select(Function(L)
                                     Dim Nota As Movimento_Documentos_Fiscais = Nothing
                                     Notas.TryGetValue(L.Ordem, Nota)
-                                    Dim Do_Produto = Not String.IsNullOrEmpty(L.Codigo_CFOP_Prod_NF)
+                                    Dim Do_Item As CFOP = Nothing
+                                    If Not Por_Ordem.TryGetValue(L.Ordem_CFOP_Prod_NF, Do_Item) Then Por_Ordem.TryGetValue(L.Ordem_CFOP_Serv_NF, Do_Item)
                                     Return New Linha_Movimentos_CFOP With {
                                         .Ordem_Movimento = L.Ordem, .Sequencia = L.Sequencia, .Data_Movimento = L.Data, .Cli_For = L.Nome,
                                         .Codigo = L.Codigo, .Produto = L.Produto, .Quantidade = L.Quantidade, .Valor = L.Preco_Total_Com_Desconto,
-                                        .CFOP = If(Do_Produto, L.Codigo_CFOP_Prod_NF, If(L.Codigo_CFOP_Serv_NF, "")),
-                                        .Nome_CFOP = If(Do_Produto, L.Nome_CFOP_Prod_NF, L.Nome_CFOP_Serv_NF),
+                                        .CFOP = If(Do_Item Is Nothing, "", Do_Item.Codigo), .Nome_CFOP = If(Do_Item Is Nothing, "", Do_Item.Nome),
                                         .CFOP_Nota = L.CFOP_NF, .Nome_CFOP_Nota = If(L.CFOP_NF IsNot Nothing AndAlso Nomes_CFOP.ContainsKey(L.CFOP_NF), Nomes_CFOP(L.CFOP_NF), ""),
                                         .Data_Nota = If(Nota Is Nothing, Nothing, Nota.Data_Emissao),
                                         .Situacao_Nota = If(Nota Is Nothing, "Em_Aberto", If(Nota.Documento_Cancelado, "Cancelada", "Fechada")),

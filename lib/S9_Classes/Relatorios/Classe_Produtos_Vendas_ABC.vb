@@ -120,7 +120,7 @@ Public Class Classe_Produtos_Vendas_ABC
         Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Fornecedores = Contexto.Set(Of Prod_Serv_Fornecedores)()
             Dim Vendidos = (From I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking()
-                            Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
+                            Join M In Sem_Orcamentos(Contexto.Set(Of Movimento)()) On I.Ordem_Movimento Equals M.Ordem
                             Join C In Contexto.Set(Of Cli_For)() On M.Ordem_Cli_For Equals C.Ordem
                             Join P In Contexto.Set(Of Prod_Serv)() On I.Ordem_Prod_Serv Equals CType(P.Ordem, Integer?)
                             Where M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso Not I.Linha_Excluida AndAlso

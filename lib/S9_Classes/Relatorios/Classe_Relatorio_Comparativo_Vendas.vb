@@ -191,7 +191,7 @@ Public Class Classe_Relatorio_Comparativo_Vendas
             Dim Inicio = Data_Inicial.Value.Date, Fim = Data_Final.Value.Date.AddDays(1)
             Dim Ordens = _Filiais.Select(Function(F) F.Ordem).ToList()
             Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
-                Dim Vendas = Contexto.Set(Of Movimento)().AsNoTracking().
+                Dim Vendas = Sem_Orcamentos(Contexto.Set(Of Movimento)().AsNoTracking()).
                     Where(Function(M) M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso
                                       M.Data >= Inicio AndAlso M.Data < Fim AndAlso Ordens.Contains(M.Ordem_Filial)).
                     GroupBy(Function(M) M.Ordem_Filial).

@@ -71,7 +71,7 @@ Public Class Classe_Relatorio_Comparativo_Vendas_Compras
             Dim Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Saida))
             Dim Inicio = Data_Inicial.Value, Fim = Data_Inicial.Value.AddMonths(Meses)
             Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
-                Dim Movimentos = Contexto.Set(Of Movimento)().AsNoTracking().
+                Dim Movimentos = Sem_Orcamentos(Contexto.Set(Of Movimento)().AsNoTracking()).
                     Where(Function(M) M.Ordem_Filial = Filial AndAlso Not M.Apagado AndAlso
                                       (M.Entrada_Saida = Entrada OrElse M.Entrada_Saida = Saida) AndAlso M.Data >= Inicio AndAlso M.Data < Fim).ToList()
                 Lista = Totalizar(Movimentos, Entrada, Saida)

@@ -50,7 +50,7 @@ Public MustInherit Class Classe_Relatorio_Varias_Filiais
         Dim Inicio = Data_Inicial.Value.Date
         Dim Fim = Data_Final.Value.Date.AddDays(1)
         Dim Ordens = Filiais()
-        Return Contexto.Set(Of Movimento)().AsNoTracking().
+        Return Sem_Orcamentos(Contexto.Set(Of Movimento)().AsNoTracking()).
             Where(Function(M) M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso
                               M.Data >= Inicio AndAlso M.Data < Fim AndAlso Ordens.Contains(M.Ordem_Filial)).ToList()
     End Function

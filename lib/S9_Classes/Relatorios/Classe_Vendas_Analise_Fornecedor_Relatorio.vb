@@ -126,7 +126,7 @@ Public Class Classe_Vendas_Analise_Fornecedor_Relatorio
                 Dim Custos = Contexto.Set(Of Prod_Serv_Filial)()
                 Dim Precos = Contexto.Set(Of Prod_Serv_Precos)().Where(Function(T) T.Ordem_Tabela_Preco = Tabela)
                 Dim Lidas = (From I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking()
-                             Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
+                             Join M In Sem_Orcamentos(Contexto.Set(Of Movimento)()) On I.Ordem_Movimento Equals M.Ordem
                              Join P In Contexto.Set(Of Prod_Serv)() On I.Ordem_Prod_Serv Equals CType(P.Ordem, Integer?)
                              Join PF In Contexto.Set(Of Prod_Serv_Fornecedores)() On PF.Ordem_Prod_Serv Equals P.Ordem
                              Join F In Contexto.Set(Of Cli_For)() On PF.Ordem_Cli_For Equals F.Ordem

@@ -42,7 +42,7 @@ Public Class Classe_Vendas_Desconto_Relatorio
         Dim Fim = Data_Final.Value.Date.AddDays(1)
         Dim Filial = CInt(If(Detalhe_Filial.Valor_Salvar, 0)), Vendedor = CInt(If(Detalhe_Vendedor.Valor_Salvar, 0))
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
-            Dim Vendas = Contexto.Set(Of Movimento)().AsNoTracking().
+            Dim Vendas = Sem_Orcamentos(Contexto.Set(Of Movimento)().AsNoTracking()).
                 Where(Function(M) M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso M.Data >= Inicio AndAlso M.Data < Fim AndAlso
                                   (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso (Vendedor = 0 OrElse M.Ordem_Vendedor1 = Vendedor)).ToList()
             Dim Ordens = Vendas.Select(Function(V) V.Ordem_Vendedor1).Distinct().ToList()

@@ -71,7 +71,7 @@ Public Class Classe_Vendas_Por_Cliente_Relatorio
         Dim Vendedor = Chave_Filtro(Detalhe_Vendedor), Vendedor2 = Chave_Filtro(Detalhe_Vendedor2), Comissionado = Chave_Filtro(Detalhe_Comissionado)
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Itens = Contexto.Set(Of View_Movimento_Prod_Serv)()
-            Dim Consulta = From M In Contexto.Set(Of Movimento)().AsNoTracking()
+            Dim Consulta = From M In Sem_Orcamentos(Contexto.Set(Of Movimento)().AsNoTracking())
                            Join C In Contexto.Set(Of Cli_For)() On M.Ordem_Cli_For Equals C.Ordem
                            Where M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso
                                  M.Data >= Inicio AndAlso M.Data < Fim AndAlso

@@ -139,7 +139,7 @@ Public Class Classe_Vendas_Por_Periodo_Relatorio
         Dim Cidade_Cliente = If(Cidade, "").Trim(), Bairro_Cliente = If(Bairro, "").Trim(), Estado_Cliente = If(Estado, "").Trim()
         Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Clientes = Contexto.Set(Of Cli_For)(), Fornecedores = Contexto.Set(Of Prod_Serv_Fornecedores)()
-            Dim Vendas = Contexto.Set(Of Movimento)().AsNoTracking().
+            Dim Vendas = Sem_Orcamentos(Contexto.Set(Of Movimento)().AsNoTracking()).
                 Where(Function(M) M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso M.Data >= Inicio AndAlso M.Data < Fim AndAlso
                                   (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso (Cliente = 0 OrElse M.Ordem_Cli_For = Cliente) AndAlso
                                   (Classe_Cliente = 0 OrElse Clientes.Any(Function(C) C.Ordem = M.Ordem_Cli_For AndAlso C.Ordem_Classe = Classe_Cliente)) AndAlso

@@ -100,7 +100,7 @@ Public Class Classe_Vendas_Relatorio
             Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
                 Dim Fornecedores = Contexto.Set(Of Prod_Serv_Fornecedores)()
                 Dim Consulta = From I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking()
-                               Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
+                               Join M In Sem_Orcamentos(Contexto.Set(Of Movimento)()) On I.Ordem_Movimento Equals M.Ordem
                                Join V In Contexto.Set(Of View_Movimento_Pesquisa)() On V.Ordem_Movimento Equals M.Ordem
                                Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
                                Join P In Contexto.Set(Of Prod_Serv)() On I.Ordem_Prod_Serv Equals CType(P.Ordem, Integer?)

@@ -71,7 +71,7 @@ Public Class Classe_Vendas_Varios_Periodos_Sintetico_Relatorio
             Dim Inicio = Lista_Datas.Min(Function(P) P.Data_Inicial.Value.Date), Fim = Lista_Datas.Max(Function(P) P.Data_Final.Value.Date).AddDays(1)
             Dim Filial = Chave_Filtro(Detalhe_Filial), Cliente = Chave_Filtro(Detalhe_Cli_For), Vendedor1 = Chave_Filtro(Detalhe_Vendedor1)
             Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
-                Dim Vendas = Contexto.Set(Of Movimento)().AsNoTracking().
+                Dim Vendas = Sem_Orcamentos(Contexto.Set(Of Movimento)().AsNoTracking()).
                     Where(Function(M) M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso
                                       M.Data >= Inicio AndAlso M.Data < Fim AndAlso
                                       (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso (Cliente = 0 OrElse M.Ordem_Cli_For = Cliente) AndAlso
