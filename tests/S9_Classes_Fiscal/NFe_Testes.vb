@@ -252,6 +252,48 @@ Public Class NFe_Testes
         Assert.DoesNotContain(Servidor.Comandos, Function(C) C.StartsWith("UPDATE"))
     End Sub
 
+    ''' <summary>
+    ''' A sale of P1 (exit tax class 1: operation 001 in SP, CFOP 5102) and P2 (class 2: 5405) to C1 in SP, typed and saved
+    ''' as the sale screen does: each item is written with its class's CFOP by its key, one given a CFOP before keeps it
+    ''' (5949), and the NF-e names each item's CFOP from its key, so it is built up to its signing (no certificate here).
+    ''' </summary>
+    <Fact>
+    Public Sub Itens_Da_Venda_Levam_A_Nota_O_CFOP_Da_Classe_De_Imposto()
+        Dim Produtos = {New Prod_Serv With {.Ordem = 1, .Codigo = "P1", .Ordem_Classe_Imposto_Saida = 1, .Ordem_NCM = 1},
+                        New Prod_Serv With {.Ordem = 2, .Codigo = "P2", .Ordem_Classe_Imposto_Saida = 2, .Ordem_NCM = 1}}
+        Dim Classes = {New View_Classe_Imposto_Operacao With {.Ordem_Classe_Imposto = 1, .Ordem_Operacao = 1, .Estados = "SP", .Ordem_CFOP_Prod_NF = 11},
+                       New View_Classe_Imposto_Operacao With {.Ordem_Classe_Imposto = 2, .Ordem_Operacao = 1, .Estados = "SP", .Ordem_CFOP_Prod_NF = 12}}
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {
+            {"Operacoes", {New Operacoes With {.Ordem = 1, .Nome = "Venda de mercadoria", .Entrada_Saida = "S"}}}, {"Cli_For", {New Cli_For With {.Ordem = 5, .Estado = "SP"}}},
+            {"NCM", {New NCM With {.Ordem = 1, .Codigo = "96081000"}}}, {"CFOP", {New CFOP With {.Ordem = 11, .Codigo = "5102"}, New CFOP With {.Ordem = 12, .Codigo = "5405"}}}}
+        Dim Itens As List(Of View_Movimento_Prod_Serv) = Nothing
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                S9_Ambiente.Ambiente.Filial_Atual.Instancia = New Filiais With {.Ordem = 3, .UF = "SP", .CNPJ = "12345678000195"}
+                Dim Venda As New Classe_Movimento_Saida_Tela_Saida
+                Venda.Nova_Linha()
+                Venda.Controlador_Operacoes.Acha1_Movimento_Ordem(1)
+                Venda.Inicia_Cli_For(5)
+                For Each I In {0, 1, 0}
+                    ' The server answers with all its rows: it holds the product typed and its class.
+                    Linhas("Prod_Serv") = {Produtos(I)}
+                    Linhas("View_Classe_Imposto_Operacao") = {Classes(I)}
+                    Venda.Controlador_Itens.Nova_Linha()
+                    Assert.True(Venda.Controlador_Itens.Linha.Acha_Produto(Produtos(I).Codigo))
+                    Venda.Controlador_Itens.Linha.Quantidade = 1D
+                    If Venda.Controlador_Itens.Lista.Count = 2 Then Venda.Controlador_Itens.Linha.Linha_Banco_Dados.CFOP_NF = "5949"
+                    Venda.Adiciona_Prod_Serv(True)
+                Next
+                Venda.Gravar()
+                Linhas("Prod_Serv") = Produtos
+                Linhas("View_Classe_Imposto_Operacao") = Classes
+                Assert.Contains("certificado", Assert.Throws(Of InvalidOperationException)(Sub() Venda.Controlador_Movimento_NFe.Gerar_NFe_Movimento(S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe)).Message)
+                Itens = Venda.Controlador_Itens.Lista.Select(Function(I) I.Linha_Banco_Dados).ToList()
+            End Sub, Linhas)
+        Assert.Equal({11, 12, 0}, Servidor.Valores.Where(Function(V) V.ContainsKey("Ordem_CFOP_Prod_NF")).Select(Function(V) CInt(V("Ordem_CFOP_Prod_NF"))))
+        Assert.Equal({"5102", "5405", "5949"}, Itens.Select(Function(I) I.CFOP_NF))
+    End Sub
+
     <Fact>
     Public Sub Nota_Complementar_Refere_A_Nota_De_Origem()
         Dim Nota As New View_Movimento_Resumo_NFe With {.Modelo = "55", .Serie = "1", .Numero = 14, .Tipo_Movimento = "S", .Data_Emissao = New Date(2024, 5, 2)}

@@ -548,8 +548,6 @@ Public Class Classe_Movimento_NFe
         If Filial Is Nothing Then Throw New InvalidOperationException("A filial atual não foi definida.")
         Dim Itens = Movimento.Controlador_Itens.Lista_Sem_Excluidos.Select(Function(I) I.Linha_Banco_Dados).ToList()
         If Itens.Count = 0 Then Throw New InvalidOperationException("A movimentação não tem itens.")
-        Dim CFOP As String = Itens.Select(Function(I) If(String.IsNullOrEmpty(I.Codigo_CFOP_Prod_NF), I.CFOP_NF, I.Codigo_CFOP_Prod_NF)).FirstOrDefault(Function(C) Not String.IsNullOrEmpty(C))
-        If String.IsNullOrEmpty(CFOP) Then Throw New InvalidOperationException("Informe o CFOP dos itens da movimentação.")
         ' The nature of the operation (natOp) is the operation's name; the movement's Natureza_Movimento is the kind of
         ' addressee (F, J, E), which the movement screens compare with Tipo_Destino_Movimento.
         Dim Natureza As String = Nothing
@@ -573,6 +571,8 @@ Public Class Classe_Movimento_NFe
             Dim Destinatario As Cli_For = Contexto.Set(Of Cli_For)().FirstOrDefault(Function(C) C.Ordem = Ordem_Cli_For)
             Dim Entrada As Boolean = Movimento.Entrada_Saida_Enum = S9_Ambiente.Enumerador.Tipos_Operacao.Entrada
             Dim Dados = Dados_Fiscais_Itens(Contexto, Itens, Entrada, Movimento.Controlador_Operacoes.Linha.Ordem, If(Destinatario Is Nothing, UF_Filial(), Destinatario.Estado))
+            Dim CFOP As String = Itens.Select(Function(I) If(String.IsNullOrEmpty(I.Codigo_CFOP_Prod_NF), I.CFOP_NF, I.Codigo_CFOP_Prod_NF)).FirstOrDefault(Function(C) Not String.IsNullOrEmpty(C))
+            If String.IsNullOrEmpty(CFOP) Then Throw New InvalidOperationException("Informe o CFOP dos itens da movimentação.")
             ' A complementary note (finality 2) refers to the note of the movement it complements.
             Dim Finalidade As String = If({"2", "3", "4"}.Contains(Movimento.Linha.Finalidade), Movimento.Linha.Finalidade, "1")
             Dim Ordem_Referenciado As Integer = Movimento.Linha.Ordem_Movimento_Referenciado.GetValueOrDefault()
@@ -610,6 +610,8 @@ Public Class Classe_Movimento_NFe
     ''' <summary>
     ''' The NCM and unit of each item's product and the operation of its tax class (of entries or exits, the item's own
     ''' class of entry first) for the movement's operation and the recipient's state (Nothing when the class has none).
+    ''' An item whose CFOP codes are blank is given, as the CFOP of its note (CFOP_NF), the code of the CFOP it keeps by its
+    ''' key (Ordem_CFOP_Prod_NF, else Ordem_CFOP_Serv_NF), as the saves keep it.
     ''' </summary>
     Friend Shared Function Dados_Fiscais_Itens(Contexto As S9DbContext, Itens As List(Of View_Movimento_Prod_Serv), Entrada As Boolean,
                                                 Ordem_Operacao As Integer, UF As String) As Dictionary(Of View_Movimento_Prod_Serv, Dados_Fiscais_Item)
@@ -620,9 +622,14 @@ Public Class Classe_Movimento_NFe
         Dim NCMs = Contexto.Set(Of NCM)().AsNoTracking().Where(Function(C) Ordens_NCM.Contains(C.Ordem)).ToDictionary(Function(C) C.Ordem, Function(C) C.Codigo)
         Dim Unidades = Contexto.Set(Of Unidades_Venda)().AsNoTracking().Where(Function(U) Ordens_Unidade.Contains(U.Ordem)).ToDictionary(Function(U) U.Ordem, Function(U) U.Codigo)
         Dim Classes = Contexto.Set(Of View_Classe_Imposto_Operacao)().AsNoTracking().Where(Function(O) O.Ordem_Operacao = Ordem_Operacao).ToList()
+        Dim Ordens_CFOP = Itens.SelectMany(Function(I) {I.Ordem_CFOP_Prod_NF, I.Ordem_CFOP_Serv_NF}).Where(Function(O) O <> 0).Distinct().ToList()
+        Dim CFOPs = Contexto.Set(Of CFOP)().AsNoTracking().Where(Function(C) Ordens_CFOP.Contains(C.Ordem)).ToDictionary(Function(C) C.Ordem, Function(C) C.Codigo)
         Dim Estado As String = If(UF, "").Trim().ToUpperInvariant()
         Dim Dados As New Dictionary(Of View_Movimento_Prod_Serv, Dados_Fiscais_Item)
         For Each Item In Itens
+            If String.IsNullOrEmpty(Item.Codigo_CFOP_Prod_NF) AndAlso String.IsNullOrEmpty(Item.CFOP_NF) Then
+                Item.CFOP_NF = If(CFOPs.ContainsKey(Item.Ordem_CFOP_Prod_NF), CFOPs(Item.Ordem_CFOP_Prod_NF), If(CFOPs.ContainsKey(Item.Ordem_CFOP_Serv_NF), CFOPs(Item.Ordem_CFOP_Serv_NF), Nothing))
+            End If
             Dim Produto = Produtos.FirstOrDefault(Function(P) P.Ordem = Item.Ordem_Prod_Serv.GetValueOrDefault())
             If Produto Is Nothing Then Continue For
             Dim Ordem_Classe As Integer = If(Entrada, If(Item.Ordem_Classe_Imposto_Entrada <> 0, Item.Ordem_Classe_Imposto_Entrada, Produto.Ordem_Classe_Imposto_Entrada), Produto.Ordem_Classe_Imposto_Saida)

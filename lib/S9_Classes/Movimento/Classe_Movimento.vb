@@ -908,11 +908,13 @@ Public MustInherit Class Classe_Movimento
 
     ''' <summary>
     ''' Adds the item being entered (Controlador_Itens.Linha) to the movement's items, checked first
-    ''' when Validar; an effected movement takes no more items. The totals are worked out again.
+    ''' when Validar, with its CFOP (Configura_CFOP_Item); an effected movement takes no more items.
+    ''' The totals are worked out again.
     ''' </summary>
     Public Overridable Sub Adiciona_Prod_Serv(Validar As Boolean)
         Verifica_Movimento_Nao_Efetivado()
         If Validar Then Controlador_Itens.Validar_Item(Controlador_Itens.Linha, True)
+        Configura_CFOP_Item(Controlador_Itens.Linha)
         Controlador_Itens.Lista_Adiciona_Linha(Controlador_Itens.Linha)
         Movimento_Alterado = True
         Calcula_Campos_Totalizadores(Nothing)
@@ -941,6 +943,27 @@ Public MustInherit Class Classe_Movimento
     Public Sub Edita_Prod_Serv(Item As Movimento_Item)
         Controlador_Itens.Linha = Item
         Edita_Prod_Serv(True)
+    End Sub
+
+    ''' <summary>
+    ''' An item of a product with no CFOP yet takes the taxes of its product's tax class for the movement's operation and
+    ''' the addressee's state (Configura_Classe_Imposto; the branch's state when there is no addressee), kept by its key as
+    ''' the saves keep it, or the operation's own CFOP where the product has no class for them. A CFOP the item was given
+    ''' (the XML import, its tax check, a copy to all) stays.
+    ''' </summary>
+    Private Sub Configura_CFOP_Item(Item As Movimento_Item)
+        Dim Operacao = Controlador_Operacoes.Linha
+        With Item.Linha_Banco_Dados
+            If Operacao Is Nothing OrElse .Ordem_Prod_Serv.GetValueOrDefault() = 0 OrElse .Ordem_CFOP_Prod_NF <> 0 OrElse .Ordem_CFOP_Serv_NF <> 0 OrElse
+               Not String.IsNullOrEmpty(.Codigo_CFOP_Prod_NF) OrElse Not String.IsNullOrEmpty(.CFOP_NF) Then Exit Sub
+            Dim Estado = If(Controlador_Cli_For.Linha?.Estado, "")
+            Try
+                Item.Configura_Classe_Imposto(If(Estado.Trim() = "", Classe_Movimento_NFe.UF_Filial(), Estado), Operacao)
+            Catch ex As S9_Excecao.Excecoes.Movimento.Imposto_Nao_Encontrado
+                .Ordem_CFOP_Prod_NF = Operacao.Ordem_CFOP_Prod_NF
+                .Ordem_CFOP_Serv_NF = Operacao.Ordem_CFOP_Serv_NF
+            End Try
+        End With
     End Sub
 
     Private Sub Verifica_Movimento_Nao_Efetivado()

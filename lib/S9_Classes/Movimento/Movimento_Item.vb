@@ -446,8 +446,9 @@ Public Class Movimento_Item
 #Region "Classe de imposto"
     ''' <summary>
     ''' The operation of the product's tax class (of exits or entries, as the operation is) that applies to the operation
-    ''' and the state of the customer or supplier; refused when the product has no such class or the class has no such
-    ''' operation for the state. Simples_Nacional: the other party is in the Simples Nacional (its CSOSN codes apply).
+    ''' and the state of the customer or supplier; refused (Imposto_Nao_Encontrado) when the product has no such class or
+    ''' the class has no such operation for the state. Simples_Nacional: the other party is in the Simples Nacional (its
+    ''' CSOSN codes apply).
     ''' </summary>
     Public Function Verifica_Classe_Imposto(Estado As String, Operacao As Operacoes, Simples_Nacional As Boolean) As View_Classe_Imposto_Operacao
         If Operacao Is Nothing Then Throw New Exception("Informe a operação para verificar a classe de imposto do produto.")
@@ -455,13 +456,13 @@ Public Class Movimento_Item
         If Produto Is Nothing Then Throw New Exception("Informe o produto para verificar a sua classe de imposto.")
         Dim Entrada = Operacao.Tipo_Operacao = Enumerador.Tipos_Operacao.Entrada
         Dim Ordem_Classe = If(Entrada, Produto.Ordem_Classe_Imposto_Entrada, Produto.Ordem_Classe_Imposto_Saida)
-        If Ordem_Classe = 0 Then Throw New Exception("O produto " & Produto.Codigo & " não tem classe de imposto de " & If(Entrada, "entrada", "saída") & ".")
+        If Ordem_Classe = 0 Then Throw New S9_Excecao.Excecoes.Movimento.Imposto_Nao_Encontrado("O produto " & Produto.Codigo & " não tem classe de imposto de " & If(Entrada, "entrada", "saída") & ".")
         Dim UF = If(Estado, "").Trim().ToUpperInvariant()
         Dim Ordem_Operacao = Operacao.Ordem
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Operacoes_Classe = Contexto.Set(Of View_Classe_Imposto_Operacao)().AsNoTracking().Where(Function(O) O.Ordem_Classe_Imposto = Ordem_Classe AndAlso O.Ordem_Operacao = Ordem_Operacao).ToList()
             Dim Achada = Operacoes_Classe.FirstOrDefault(Function(O) Classe_Classe_Imposto_Operacao.Lista_Estados(O.Estados).Contains(UF))
-            If Achada Is Nothing Then Throw New Exception("A classe de imposto do produto " & Produto.Codigo & " não tem a operação " & Operacao.Codigo & " para o estado " & UF & ".")
+            If Achada Is Nothing Then Throw New S9_Excecao.Excecoes.Movimento.Imposto_Nao_Encontrado("A classe de imposto do produto " & Produto.Codigo & " não tem a operação " & Operacao.Codigo & " para o estado " & UF & ".")
             Return Achada
         End Using
     End Function
