@@ -38,15 +38,25 @@ Public Class Conciliacao_Bancaria_Testes
     End Sub
 
     ''' <summary>
-    ''' A statement line posted from the reconciliation is written reconciled: the statement read again (Confirmar again,
-    ''' or the next statement holding it) pairs the line with that entry and offers nothing to post.
+    ''' Statement A (TARIFA PACOTE -20,00 with no document, DEPOSITO 300,00 doc 777) posted on 10/03, within statement B
+    ''' (TARIFA PACOTE -20,00, PIX 80,00 doc 888, up to 12/03): B's fee is a new line, offered with the PIX, not paired
+    ''' with A's fee; once B is posted too, A read again (Confirmar again, or the file again) and B read again pair their
+    ''' lines with the entries posted from them and offer nothing, so nothing is written twice.
     ''' </summary>
     <Fact>
-    Public Sub Linha_Lancada_Pela_Conciliacao_Casa_Com_O_Seu_Lancamento_Ao_Ler_O_Extrato_De_Novo()
-        Dim Lancada As New Nexx_Lanca_Bancario_Tela With {.Ordem = 5, .Valor_Lancamento = 150.5D, .Numero_Documento = "123", .Consolidado = True, .Lancado = True}
-        Dim Juntos = Classe_Nexxera.Casar({Lancada}, {New Nexx_Lanc_Bancario With {.Valor = 150.5D, .Numero_Documento = "123"}})
+    Public Sub Linhas_Lancadas_Casam_Com_O_Seu_Extrato_E_Nao_Com_O_Seguinte()
+        Dim Lancado = Function(Ordem As Integer, Data As Date, Valor As Decimal, Documento As String) New Nexx_Lanca_Bancario_Tela With {
+                          .Ordem = Ordem, .Data_Lancamento = Data, .Valor_Lancamento = Valor, .Numero_Documento = Documento, .Consolidado = True, .Lancado = True}
+        Dim A = Classe_Nexxera.Ler_Linhas({Linha_E("02032026", "2000", "D"c, "TARIFA PACOTE", ""), Linha_E("04032026", "30000", "C"c, "DEPOSITO", "777")})
+        Dim B = Classe_Nexxera.Ler_Linhas({Linha_E("09032026", "2000", "D"c, "TARIFA PACOTE", ""), Linha_E("12032026", "8000", "C"c, "PIX", "888")})
+        Dim A_Lancar = Function(Gravados As IEnumerable(Of Nexx_Lanca_Bancario_Tela), Extrato As IEnumerable(Of Nexx_Lanc_Bancario)) _
+                           Classe_Nexxera.Casar(Gravados, Extrato).Where(Function(L) Not L.Lancado).Select(Function(L) L.Descricao)
+        Dim De_A = {Lancado(1, #3/10/2026#, -20D, ""), Lancado(2, #3/10/2026#, 300D, "777")}
 
-        Assert.Equal({5}, Juntos.Select(Function(L) L.Ordem))
+        Assert.Equal({"TARIFA PACOTE", "PIX"}, A_Lancar(De_A, B))
+        Dim Todos = De_A.Concat({Lancado(3, #3/15/2026#, -20D, ""), Lancado(4, #3/15/2026#, 80D, "888")}).ToList()
+        Assert.Empty(A_Lancar(Todos, A))
+        Assert.Empty(A_Lancar(Todos, B))
     End Sub
 
 End Class

@@ -84,18 +84,23 @@ Public Class Classe_Nexxera
     ''' <summary>
     ''' Each statement line takes the first recorded entry it has not paired yet with the same value and, when both carry
     ''' a document, the same document, one not yet reconciled first, else one reconciled before (a line posted from a
-    ''' statement is written reconciled, and the statement may be read again): that entry becomes Consolidado. A
-    ''' statement line with none is added as a line to post (not Lancado). The recorded entries come first, then the
-    ''' lines to post.
+    ''' statement is written reconciled, and the statement may be read again): that entry becomes Consolidado. An entry
+    ''' reconciled before pairs only a line of its own document or, neither having one, when it is dated on or after the
+    ''' statement's last line: the screen posts a line on the working date, after the statement was issued, so an entry
+    ''' dated before it was posted from an earlier statement and pairs none of this one's. A statement line with none is
+    ''' added as a line to post (not Lancado). The recorded entries come first, then the lines to post.
     ''' </summary>
     Public Shared Function Casar(Gravados As IEnumerable(Of Nexx_Lanca_Bancario_Tela), Extrato As IEnumerable(Of Nexx_Lanc_Bancario)) As ObservableCollection(Of Nexx_Lanca_Bancario_Tela)
         Dim Resultado As New ObservableCollection(Of Nexx_Lanca_Bancario_Tela)(If(Gravados, Enumerable.Empty(Of Nexx_Lanca_Bancario_Tela)()))
         Dim A_Lancar As New List(Of Nexx_Lanca_Bancario_Tela)
         Dim Casados As New HashSet(Of Nexx_Lanca_Bancario_Tela)
-        For Each Linha In If(Extrato, Enumerable.Empty(Of Nexx_Lanc_Bancario)())
+        Dim Linhas = If(Extrato, Enumerable.Empty(Of Nexx_Lanc_Bancario)()).ToList()
+        Dim Ultima_Data = Linhas.Max(Function(L) L.Data_Lancamento).GetValueOrDefault()
+        For Each Linha In Linhas
             Dim Documento = If(Linha.Numero_Documento, "").Trim()
             Dim Par = Resultado.Where(Function(G) Not Casados.Contains(G) AndAlso G.Valor_Lancamento = Linha.Valor AndAlso
-                                                 (Documento = "" OrElse String.IsNullOrWhiteSpace(G.Numero_Documento) OrElse G.Numero_Documento.Trim() = Documento)).
+                                                 If(G.Consolidado, If(G.Numero_Documento, "").Trim() = Documento AndAlso (Documento <> "" OrElse G.Data_Lancamento.GetValueOrDefault() >= Ultima_Data),
+                                                    Documento = "" OrElse String.IsNullOrWhiteSpace(G.Numero_Documento) OrElse G.Numero_Documento.Trim() = Documento)).
                 OrderBy(Function(G) G.Consolidado).FirstOrDefault()
             If Par IsNot Nothing Then
                 Casados.Add(Par)
