@@ -113,6 +113,33 @@ Public Class Campos_Ligados_Testes
     End Sub
 
     ''' <summary>
+    ''' A binding that goes two ways (Mode=TwoWay, or none on a property bound two ways by default: a box's text or value, a
+    ''' check, a list's choice, a popup's IsOpen) writes back into its member, which WPF refuses as the screen opens (in an
+    ''' editable grid, as a cell is edited) when the member has no public setter: the receipts' page and origins, the
+    ''' commission reports' branch, seller and commissioned, the notices' totals, the XML import's error, the price
+    ''' re-marking list and the document filter's area; in editable grids, the XML import's product code, the freight
+    ''' documents' kind of freight, the received NF-e's status and the future-delivery items grouped.
+    ''' </summary>
+    <Fact>
+    Public Sub Ligacoes_De_Duas_Vias_Tem_Membro_Gravavel()
+        Gravaveis("Tela_Financeiro_Recibo", GetType(Classe_Financeiro_Recibos))
+        Gravaveis("Tela_Financeiro_Recibo_Varias_Contas", GetType(Classe_Financeiro_Recibos_Varias_Contas))
+        Gravaveis("Tela_Rel_Comissoes_Por_Venda", GetType(Classe_Comissoes_Por_Venda_Relatorio))
+        Gravaveis("Tela_Rel_Comissoes_Resumo_Vendedor", GetType(Classe_Comissoes_Resumo_Vendedor_Relatorio))
+        Gravaveis("UC_Rel_Comissoes_Geral", GetType(Classe_Comissoes_Simples_Movimento_Relatorio))
+        Gravaveis("UC_Cheques_Depositar", GetType(Classe_Aviso_Cheques_Depositar))
+        Gravaveis("UC_Contas_Pagar", GetType(Classe_Aviso_Contas_Pagar))
+        Gravaveis("UC_Contas_Receber", GetType(Classe_Aviso_Contas_Receber))
+        Gravaveis("UC_Movimento_Erro_Item_Nao_Importado", GetType(Exception), "Erro.")
+        Gravaveis("UC_Remarcacao_Preco_Lista_Produtos", GetType(Classe_Remarcacao_Preco))
+        Gravaveis("Tela_Documento_Cadastro_Busca_Filtro", GetType(Classe_Documentos))
+        Gravaveis("UC_Movimento_Importar_XML", GetType(Classe_View_Movimento_Prod_Serv_Importacao_Xml), Grade:="DataGrid_Produtos_XML")
+        Gravaveis("UC_Entrega_Conhecimento_Frete", GetType(Classe_Movimento_Documentos_Fiscais_Conhecimento_Frete.Movimento_Conhecimento_Frete_Grid), Grade:="DataGrid_Frete")
+        Gravaveis("UC_NFe_Destinadas_Manifestacoes", GetType(S9_Classe_Dados.NFe_Destinadas_Notas), Grade:="DataGrid_Notas")
+        Gravaveis("Tela_Movimento_Prod_Serv_VEF", GetType(Produtos_Agrupados_VEF), Grade:="DataGrid_Resultados")
+    End Sub
+
+    ''' <summary>
     ''' Bindings left naming members nothing has, as nothing reads what they would hold, by screen: the receipt's "Incluir contas
     ''' pendentes" and its print buttons' lock, the bank account's slip configuration, bank use and extra field, the XML
     ''' import's sellers' Cadastro_Selecionado (a box property nothing reads).
@@ -234,6 +261,71 @@ Public Class Campos_Ligados_Testes
             Next
         Next
     End Sub
+
+    ''' <summary>Properties the screens' controls bind two ways unless told otherwise (Text but a TextBlock's).</summary>
+    Private Shared ReadOnly Duas_Vias_Por_Padrao As String() = {"Text", "IsOpen", "IsChecked", "SelectedValue", "SelectedItem", "SelectedIndex",
+        "Value", "Valor", "Valor_Salvar", "Binding_Chave", "Binding", "Data_Selecionada", "SelectedDate", "DateBinding", "SelectedItemBind"}
+
+    ''' <summary>
+    ''' Checks that the screen Arquivo, whose DataContext is a Tipo, binds two ways only members with a public setter (a path
+    ''' starting with Raiz is read from Tipo after it; an element's own DataContext is followed); with Grade, the bound columns
+    ''' of that grid, whose rows are Tipo, when the grid and the column may be edited. Members Tipo lacks are left to Ligados.
+    ''' </summary>
+    Private Shared Sub Gravaveis(Arquivo As String, Tipo As Type, Optional Raiz As String = "", Optional Grade As String = Nothing)
+        Dim Tela = XElement.Parse(Fonte(Arquivo & ".xaml"))
+        Dim Editavel = Function(E As XElement) CStr(E.Attribute("IsReadOnly")) <> "True"
+        Dim Grid = If(Grade Is Nothing, Nothing, Tela.Descendants().Single(Function(E) Nome(E) = Grade))
+        Dim Lidos = If(Grid Is Nothing, Com_Contexto(Tela, Tipo),
+                       Grid.Descendants().Where(Function(C) Regex.IsMatch(C.Name.LocalName, "^[^.]*(Coluna|Column)") AndAlso Not Regex.IsMatch(C.Name.LocalName, "Botao|Template") AndAlso
+                                                             Editavel(C) AndAlso Editavel(Grid)).Select(Function(C) (C, Tipo)))
+        For Each Lido In Lidos
+            For Each Atributo In Lido.Item1.Attributes().Where(Function(A) A.Value.StartsWith("{Binding ") OrElse A.Name.LocalName = "ValorPath")
+                Dim Modo = Regex.Match(Atributo.Value, "Mode=(\w+)").Groups(1).Value
+                Dim Duas_Vias = If(Modo <> "", Modo = "TwoWay" OrElse Modo = "OneWayToSource",
+                                   If(Grade IsNot Nothing, {"Binding", "Binding_IdealSoft", "ValorPath"}.Contains(Atributo.Name.LocalName),
+                                      Duas_Vias_Por_Padrao.Contains(Atributo.Name.LocalName) AndAlso Not (Atributo.Name.LocalName = "Text" AndAlso Lido.Item1.Name.LocalName.Contains("TextBlock"))))
+                If Not Duas_Vias OrElse Regex.IsMatch(Atributo.Value, "ElementName=|RelativeSource=|[{,]\s*Source=") Then Continue For
+                Dim Partes = If(Atributo.Value.StartsWith("{"), Caminho_Da_Ligacao(Atributo.Value), Atributo.Value)
+                Partes = If(Raiz <> "" AndAlso Partes.StartsWith(Raiz), Partes.Substring(Raiz.Length), Partes)
+                Dim Dono = Tipo_Do_Caminho(Lido.Item2, Partes.Substring(0, Math.Max(Partes.LastIndexOf("."c), 0)))
+                Dim Ultimo = Partes.Split("."c).Last()
+                If Dono Is Nothing OrElse Dono Is GetType(Object) OrElse Tipo_Do_Membro(Dono, Ultimo) Is Nothing Then Continue For
+                Assert.True(Gravavel(Dono, Ultimo), Arquivo & ": " & Atributo.Name.LocalName & "=" & Atributo.Value)
+            Next
+        Next
+    End Sub
+
+    ''' <summary>The type the path Caminho leads to from Tipo (Nothing: a member is missing; Object: not read further).</summary>
+    Private Shared Function Tipo_Do_Caminho(Tipo As Type, Caminho As String) As Type
+        For Each Parte In Caminho.Split("."c).Where(Function(P) P <> "")
+            If Tipo Is Nothing OrElse Tipo Is GetType(Object) Then Exit For
+            Tipo = Tipo_Do_Membro(Tipo, Parte)
+        Next
+        Return Tipo
+    End Function
+
+    ''' <summary>Whether the property Nome of Tipo (or of a type it inherits, read on its declaration) has a public setter.</summary>
+    Private Shared Function Gravavel(Tipo As Type, Nome As String) As Boolean
+        Dim Membro = (If(Tipo.IsConstructedGenericType, Tipo.GetGenericTypeDefinition(), Tipo)).GetProperty(Nome, Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.DeclaredOnly)
+        If Membro Is Nothing Then Return Gravavel(Tipo.BaseType, Nome)
+        Return Membro.SetMethod IsNot Nothing AndAlso Membro.SetMethod.IsPublic
+    End Function
+
+    ''' <summary>
+    ''' The element and those under it, outside templates, columns, styles and resources, each with the type of its DataContext:
+    ''' Tipo, or the member its own DataContext="{Binding X}" reads from its parent's (none further when that is unknown).
+    ''' </summary>
+    Private Shared Iterator Function Com_Contexto(Elemento As XElement, Tipo As Type) As IEnumerable(Of (XElement, Type))
+        Dim Proprio = CStr(Elemento.Attribute("DataContext"))
+        If Elemento.Parent IsNot Nothing AndAlso Proprio IsNot Nothing Then Tipo = If(Proprio.StartsWith("{Binding "), Tipo_Do_Caminho(Tipo, Caminho_Da_Ligacao(Proprio)), Nothing)
+        If Tipo Is Nothing OrElse Tipo Is GetType(Object) Then Return
+        Yield (Elemento, Tipo)
+        For Each Filho In Elemento.Elements().Where(Function(F) Not Regex.IsMatch(F.Name.LocalName, "(Template|Columns?|Style|Resources|Triggers)$|Coluna"))
+            For Each Neto In Com_Contexto(Filho, Tipo)
+                Yield Neto
+            Next
+        Next
+    End Function
 
     Private Shared Function Nome(Elemento As XElement) As String
         Return If(CStr(Elemento.Attribute(X + "Name")), CStr(Elemento.Attribute("Name")))
