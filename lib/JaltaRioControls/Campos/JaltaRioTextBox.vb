@@ -250,7 +250,8 @@ Public Class JaltaRioTextBox
         Dim Valor_Tela = {ValueProperty, Valor_SalvarProperty, Binding_ChaveProperty}.FirstOrDefault(Function(P) BindingOperations.IsDataBound(Me, P))
         If Valor_Tela IsNot Nothing AndAlso Not BindingOperations.IsDataBound(Me, Propriedade_Value) Then
             SetBinding(Propriedade_Value, New Binding(Valor_Tela.Name) With {.Source = Me, .Mode = BindingMode.TwoWay,
-                       .UpdateSourceTrigger = If(Valor_Tela Is ValueProperty, UpdateSourceTrigger.PropertyChanged, UpdateSourceTrigger.LostFocus)})
+                       .UpdateSourceTrigger = If(Valor_Tela Is ValueProperty, UpdateSourceTrigger.PropertyChanged, UpdateSourceTrigger.LostFocus),
+                       .Converter = If(Propriedade_Value.PropertyType Is GetType(Decimal), New Conversor_Valor_Numerico, Nothing)})
         End If
         If BindingOperations.IsDataBound(Me, TextoProperty) AndAlso Not BindingOperations.IsDataBound(Me, TextProperty) Then
             SetBinding(TextProperty, New Binding("Texto") With {.Source = Me, .Mode = BindingMode.TwoWay})
