@@ -320,11 +320,16 @@ Public Class Campos_Ligados_Testes
         If Elemento.Parent IsNot Nothing AndAlso Proprio IsNot Nothing Then Tipo = If(Proprio.StartsWith("{Binding "), Tipo_Do_Caminho(Tipo, Caminho_Da_Ligacao(Proprio)), Nothing)
         If Tipo Is Nothing OrElse Tipo Is GetType(Object) Then Return
         Yield (Elemento, Tipo)
-        For Each Filho In Elemento.Elements().Where(Function(F) Not Regex.IsMatch(F.Name.LocalName, "(Template|Columns?|Style|Resources|Triggers)$|Coluna"))
+        For Each Filho In Filhos(Elemento)
             For Each Neto In Com_Contexto(Filho, Tipo)
                 Yield Neto
             Next
         Next
+    End Function
+
+    ''' <summary>The children of the element outside templates, columns (Coluna), styles, resources and triggers.</summary>
+    Private Shared Function Filhos(Elemento As XElement) As IEnumerable(Of XElement)
+        Return Elemento.Elements().Where(Function(F) Not Regex.IsMatch(F.Name.LocalName, "(Template|Columns?|Style|Resources|Triggers)$|Coluna"))
     End Function
 
     Private Shared Function Nome(Elemento As XElement) As String
@@ -387,7 +392,7 @@ Public Class Campos_Ligados_Testes
         If Elemento.Parent IsNot Nothing AndAlso CStr(Elemento.Attribute("Visibility")) = "Collapsed" AndAlso Not Listados.Contains(Nome(Elemento)) Then Return
         Yield Elemento
         If Elemento.Parent IsNot Nothing AndAlso Elemento.Attribute("DataContext") IsNot Nothing Then Return
-        For Each Filho In Elemento.Elements().Where(Function(F) Not Regex.IsMatch(F.Name.LocalName, "(Template|Columns?|Style|Resources|Triggers)$|Coluna"))
+        For Each Filho In Filhos(Elemento)
             For Each Neto In Elementos(Filho, Listados)
                 Yield Neto
             Next
