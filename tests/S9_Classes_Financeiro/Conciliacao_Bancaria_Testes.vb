@@ -46,7 +46,7 @@ Public Class Conciliacao_Bancaria_Testes
     <Fact>
     Public Sub Linhas_Lancadas_Casam_Com_O_Seu_Extrato_E_Nao_Com_O_Seguinte()
         Dim Lancado = Function(Ordem As Integer, Data As Date, Valor As Decimal, Documento As String) New Nexx_Lanca_Bancario_Tela With {
-                          .Ordem = Ordem, .Data_Lancamento = Data, .Valor_Lancamento = Valor, .Numero_Documento = Documento, .Consolidado = True, .Lancado = True}
+                          .Ordem = Ordem, .Data_Lancamento = Data, .Valor_Lancamento = Valor, .Numero_Documento = Documento, .Consolidado = True, .Lancado = True, .Tela_Origem = "Nexxera"}
         Dim A = Classe_Nexxera.Ler_Linhas({Linha_E("02032026", "2000", "D"c, "TARIFA PACOTE", ""), Linha_E("04032026", "30000", "C"c, "DEPOSITO", "777")})
         Dim B = Classe_Nexxera.Ler_Linhas({Linha_E("09032026", "2000", "D"c, "TARIFA PACOTE", ""), Linha_E("12032026", "8000", "C"c, "PIX", "888")})
         Dim A_Lancar = Function(Gravados As IEnumerable(Of Nexx_Lanca_Bancario_Tela), Extrato As IEnumerable(Of Nexx_Lanc_Bancario)) _
@@ -57,6 +57,24 @@ Public Class Conciliacao_Bancaria_Testes
         Dim Todos = De_A.Concat({Lancado(3, #3/15/2026#, -20D, ""), Lancado(4, #3/15/2026#, 80D, "888")}).ToList()
         Assert.Empty(A_Lancar(Todos, A))
         Assert.Empty(A_Lancar(Todos, B))
+    End Sub
+
+    ''' <summary>
+    ''' Entries recorded by hand, dated inside statement C (TARIFA -35,00 on 20/03, DEPOSITO 120,00 doc 555, PAGTO BOLETO
+    ''' -45,00, to 22/03), one with a document the line lacks, one lacking the line's: C read twice pairs all three both
+    ''' times and offers nothing to post.
+    ''' </summary>
+    <Fact>
+    Public Sub Extrato_Lido_De_Novo_Casa_Com_Os_Lancamentos_Feitos_A_Mao()
+        Dim Gravados = {New Nexx_Lanca_Bancario_Tela With {.Ordem = 1, .Data_Lancamento = #3/20/2026#, .Valor_Lancamento = -35D, .Lancado = True},
+                        New Nexx_Lanca_Bancario_Tela With {.Ordem = 2, .Data_Lancamento = #3/21/2026#, .Valor_Lancamento = 120D, .Lancado = True},
+                        New Nexx_Lanca_Bancario_Tela With {.Ordem = 3, .Data_Lancamento = #3/21/2026#, .Valor_Lancamento = -45D, .Numero_Documento = "X1", .Lancado = True}}
+        Dim C = Classe_Nexxera.Ler_Linhas({Linha_E("20032026", "3500", "D"c, "TARIFA", ""), Linha_E("21032026", "12000", "C"c, "DEPOSITO", "555"),
+                                           Linha_E("22032026", "4500", "D"c, "PAGTO BOLETO", "")})
+        For Each Leitura In {1, 2}
+            Assert.Equal({1, 2, 3}, Classe_Nexxera.Casar(Gravados, C).Select(Function(L) L.Ordem))
+        Next
+        Assert.All(Gravados, Sub(G) Assert.True(G.Consolidado))
     End Sub
 
 End Class

@@ -59,7 +59,7 @@ Public Class Classe_Nexxera
                 OrderBy(Function(L) L.Data_Emissao).ThenBy(Function(L) L.Ordem).ToList()
             Return New ObservableCollection(Of Nexx_Lanca_Bancario_Tela)(Lidos.Select(Function(L) New Nexx_Lanca_Bancario_Tela With {
                 .Ordem = L.Ordem, .Data_Lancamento = L.Data_Emissao, .Numero_Documento = L.Numero_Documento, .Descricao = L.Descricao,
-                .Valor_Lancamento = If(L.Credito_Debito = Debito, -L.Valor, L.Valor), .Consolidado = L.Consolidado, .Lancado = True}))
+                .Valor_Lancamento = If(L.Credito_Debito = Debito, -L.Valor, L.Valor), .Consolidado = L.Consolidado, .Lancado = True, .Tela_Origem = L.Tela_Origem}))
         End Using
     End Function
 
@@ -85,10 +85,12 @@ Public Class Classe_Nexxera
     ''' Each statement line takes the first recorded entry it has not paired yet with the same value and, when both carry
     ''' a document, the same document, one not yet reconciled first, else one reconciled before (a line posted from a
     ''' statement is written reconciled, and the statement may be read again): that entry becomes Consolidado. An entry
-    ''' reconciled before pairs only a line of its own document or, neither having one, when it is dated on or after the
-    ''' statement's last line: the screen posts a line on the working date, after the statement was issued, so an entry
-    ''' dated before it was posted from an earlier statement and pairs none of this one's. A statement line with none is
-    ''' added as a line to post (not Lancado). The recorded entries come first, then the lines to post.
+    ''' posted from a statement (Tela_Origem Nexxera) and reconciled pairs only a line of its own document or, neither
+    ''' having one, when it is dated on or after the statement's last line: the screen posts a line on the working date,
+    ''' after the statement was issued, so an entry dated before it was posted from an earlier statement and pairs none of
+    ''' this one's. An entry recorded by hand keeps its own date, inside the statement's period, and document: reconciled,
+    ''' it pairs as an open one. A statement line with none is added as a line to post (not Lancado). The recorded entries
+    ''' come first, then the lines to post.
     ''' </summary>
     Public Shared Function Casar(Gravados As IEnumerable(Of Nexx_Lanca_Bancario_Tela), Extrato As IEnumerable(Of Nexx_Lanc_Bancario)) As ObservableCollection(Of Nexx_Lanca_Bancario_Tela)
         Dim Resultado As New ObservableCollection(Of Nexx_Lanca_Bancario_Tela)(If(Gravados, Enumerable.Empty(Of Nexx_Lanca_Bancario_Tela)()))
@@ -99,7 +101,7 @@ Public Class Classe_Nexxera
         For Each Linha In Linhas
             Dim Documento = If(Linha.Numero_Documento, "").Trim()
             Dim Par = Resultado.Where(Function(G) Not Casados.Contains(G) AndAlso G.Valor_Lancamento = Linha.Valor AndAlso
-                                                 If(G.Consolidado, If(G.Numero_Documento, "").Trim() = Documento AndAlso (Documento <> "" OrElse G.Data_Lancamento.GetValueOrDefault() >= Ultima_Data),
+                                                 If(G.Consolidado AndAlso G.Tela_Origem = Tela_De_Origem.Nexxera.ToString(), If(G.Numero_Documento, "").Trim() = Documento AndAlso (Documento <> "" OrElse G.Data_Lancamento.GetValueOrDefault() >= Ultima_Data),
                                                     Documento = "" OrElse String.IsNullOrWhiteSpace(G.Numero_Documento) OrElse G.Numero_Documento.Trim() = Documento)).
                 OrderBy(Function(G) G.Consolidado).FirstOrDefault()
             If Par IsNot Nothing Then

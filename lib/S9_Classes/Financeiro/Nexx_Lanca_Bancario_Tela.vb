@@ -13,6 +13,8 @@ Public Class Nexx_Lanca_Bancario_Tela
     Public Property Numero_Documento As String
     Public Property Descricao As String
     Public Property Valor_Lancamento As Decimal
+    ''' <summary>The screen the recorded entry was written from (Nexxera: posted from a statement).</summary>
+    Public Property Tela_Origem As String
 
     Private _Consolidado As Boolean
     Public Property Consolidado As Boolean
