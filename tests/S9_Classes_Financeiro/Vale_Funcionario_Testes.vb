@@ -52,4 +52,13 @@ Public Class Vale_Funcionario_Testes
         Assert.DoesNotContain(Comandos, Function(C) C.StartsWith("INSERT"))
     End Sub
 
+    ''' <summary>The search for employee 050, which the screen hands as the number 50, reads the vouchers of that employee.</summary>
+    <Fact>
+    Public Sub Busca_Pelo_Codigo_Com_Zeros_Le_Os_Vales_Do_Funcionario()
+        Dim Funcionarios = {New Funcionarios With {.Ordem = 7, .Codigo = "050"}, New Funcionarios With {.Ordem = 8, .Codigo = "005"}}
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub() Call New Classe_Financeiro_Vale_Funcionario().Pesquisar(, 50),
+                                                            New Dictionary(Of String, IEnumerable) From {{"Funcionarios", Funcionarios}})
+        Assert.Contains("WHERE [Extent1].[Ordem_Funcionario] IN (7)", Servidor.Comandos.Last())
+    End Sub
+
 End Class

@@ -153,8 +153,9 @@ Public Class Classe_Financeiro_Vale_Funcionario
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
         Dim Consulta As IQueryable(Of View_Funcionarios_Vales) = Contexto_Pesquisa.Set(Of View_Funcionarios_Vales)()
         If _Codigo_Funcionario_Pesquisa <> 0 Then
-            Dim Codigo = _Codigo_Funcionario_Pesquisa.ToString()
-            Dim Ordens = Contexto_Pesquisa.Set(Of Funcionarios)().Where(Function(F) F.Codigo = Codigo).Select(Function(F) F.Ordem)
+            ' The codes are kept as text with the zeros of their width ("050"): the employee is the one whose code holds the number.
+            Dim Codigo = _Codigo_Funcionario_Pesquisa
+            Dim Ordens = Contexto_Pesquisa.Set(Of Funcionarios)().Select(Function(F) New With {F.Ordem, F.Codigo}).ToList().Where(Function(F) Val(F.Codigo) = Codigo).Select(Function(F) F.Ordem).ToList()
             Consulta = Consulta.Where(Function(V) Ordens.Contains(V.Ordem_Funcionario))
         End If
         If _Baixados_Pesquisa.HasValue Then
