@@ -252,6 +252,40 @@ Public Class NFe_Testes
         Assert.DoesNotContain(Servidor.Comandos, Function(C) C.StartsWith("UPDATE"))
     End Sub
 
+    ''' <summary>P1 (exit tax class 1, entry class 3) and P2 (exit class 2).</summary>
+    Private Shared ReadOnly Produtos As Prod_Serv() = {New Prod_Serv With {.Ordem = 1, .Codigo = "P1", .Ordem_Classe_Imposto_Saida = 1, .Ordem_Classe_Imposto_Entrada = 3, .Ordem_NCM = 1},
+                                                      New Prod_Serv With {.Ordem = 2, .Codigo = "P2", .Ordem_Classe_Imposto_Saida = 2, .Ordem_NCM = 1}}
+    ''' <summary>The classes' operations in SP: 001 gives P1 5102 (ICMS 00 at 18 %) and P2 5405; 003 gives P1 1202.</summary>
+    Private Shared ReadOnly Classes As View_Classe_Imposto_Operacao() = {
+        New View_Classe_Imposto_Operacao With {.Ordem_Classe_Imposto = 1, .Ordem_Operacao = 1, .Estados = "SP", .Ordem_CFOP_Prod_NF = 11, .ICMS_CST_CSOSN = "00", .ICMS_Percentual_Norm = 18D},
+        New View_Classe_Imposto_Operacao With {.Ordem_Classe_Imposto = 2, .Ordem_Operacao = 1, .Estados = "SP", .Ordem_CFOP_Prod_NF = 12},
+        New View_Classe_Imposto_Operacao With {.Ordem_Classe_Imposto = 3, .Ordem_Operacao = 3, .Estados = "SP", .Ordem_CFOP_Prod_NF = 14}}
+    ''' <summary>The operations 001 sale (its own CFOP 5101), 005 quote and 003 return of sale.</summary>
+    Private Shared ReadOnly Operacoes As Operacoes() = {New Operacoes With {.Ordem = 1, .Nome = "Venda de mercadoria", .Entrada_Saida = "S", .Ordem_CFOP_Prod_NF = 13},
+                                                        New Operacoes With {.Ordem = 5, .Nome = "Orçamento", .Entrada_Saida = "S"},
+                                                        New Operacoes With {.Ordem = 3, .Nome = "Devolução de venda", .Entrada_Saida = "E"}}
+
+    ''' <summary>The rows the server holds for a sale: operation 001, C1 (SP), the NCM and the CFOPs.</summary>
+    Private Shared Function Cadastros_Venda() As Dictionary(Of String, IEnumerable)
+        Return New Dictionary(Of String, IEnumerable) From {
+            {"Operacoes", {Operacoes(0)}}, {"Cli_For", {New Cli_For With {.Ordem = 5, .Estado = "SP"}}}, {"NCM", {New NCM With {.Ordem = 1, .Codigo = "96081000"}}},
+            {"CFOP", {New CFOP With {.Ordem = 11, .Codigo = "5102"}, New CFOP With {.Ordem = 12, .Codigo = "5405"}, New CFOP With {.Ordem = 13, .Codigo = "5101"}, New CFOP With {.Ordem = 14, .Codigo = "1202"}}}}
+    End Function
+
+    ''' <summary>
+    ''' Types one unit of the product I (given CFOP_NF, when not Nothing) as the item header does; the server answers with all
+    ''' its rows: it holds the product and its class's operation for the sale's operation, if any.
+    ''' </summary>
+    Private Shared Sub Digitar(Venda As Classe_Movimento_Saida_Tela_Saida, I As Integer, Linhas As Dictionary(Of String, IEnumerable), Optional CFOP_NF As String = Nothing)
+        Linhas("Prod_Serv") = {Produtos(I)}
+        Linhas("View_Classe_Imposto_Operacao") = Classes.Where(Function(C) C.Ordem_Classe_Imposto = Produtos(I).Ordem_Classe_Imposto_Saida AndAlso C.Ordem_Operacao = Venda.Controlador_Operacoes.Linha.Ordem).ToList()
+        Venda.Controlador_Itens.Nova_Linha()
+        Assert.True(Venda.Controlador_Itens.Linha.Acha_Produto(Produtos(I).Codigo))
+        Venda.Controlador_Itens.Linha.Quantidade = 1D
+        If CFOP_NF IsNot Nothing Then Venda.Controlador_Itens.Linha.Linha_Banco_Dados.CFOP_NF = CFOP_NF
+        Venda.Adiciona_Prod_Serv(True)
+    End Sub
+
     ''' <summary>
     ''' A sale of P1 (exit tax class 1: operation 001 in SP, CFOP 5102) and P2 (class 2: 5405) to C1 in SP, typed and saved
     ''' as the sale screen does: each item is written with its class's CFOP by its key, one given a CFOP before keeps it
@@ -259,13 +293,7 @@ Public Class NFe_Testes
     ''' </summary>
     <Fact>
     Public Sub Itens_Da_Venda_Levam_A_Nota_O_CFOP_Da_Classe_De_Imposto()
-        Dim Produtos = {New Prod_Serv With {.Ordem = 1, .Codigo = "P1", .Ordem_Classe_Imposto_Saida = 1, .Ordem_NCM = 1},
-                        New Prod_Serv With {.Ordem = 2, .Codigo = "P2", .Ordem_Classe_Imposto_Saida = 2, .Ordem_NCM = 1}}
-        Dim Classes = {New View_Classe_Imposto_Operacao With {.Ordem_Classe_Imposto = 1, .Ordem_Operacao = 1, .Estados = "SP", .Ordem_CFOP_Prod_NF = 11},
-                       New View_Classe_Imposto_Operacao With {.Ordem_Classe_Imposto = 2, .Ordem_Operacao = 1, .Estados = "SP", .Ordem_CFOP_Prod_NF = 12}}
-        Dim Linhas As New Dictionary(Of String, IEnumerable) From {
-            {"Operacoes", {New Operacoes With {.Ordem = 1, .Nome = "Venda de mercadoria", .Entrada_Saida = "S"}}}, {"Cli_For", {New Cli_For With {.Ordem = 5, .Estado = "SP"}}},
-            {"NCM", {New NCM With {.Ordem = 1, .Codigo = "96081000"}}}, {"CFOP", {New CFOP With {.Ordem = 11, .Codigo = "5102"}, New CFOP With {.Ordem = 12, .Codigo = "5405"}}}}
+        Dim Linhas = Cadastros_Venda()
         Dim Itens As List(Of View_Movimento_Prod_Serv) = Nothing
         Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
             Sub()
@@ -275,14 +303,7 @@ Public Class NFe_Testes
                 Venda.Controlador_Operacoes.Acha1_Movimento_Ordem(1)
                 Venda.Inicia_Cli_For(5)
                 For Each I In {0, 1, 0}
-                    ' The server answers with all its rows: it holds the product typed and its class.
-                    Linhas("Prod_Serv") = {Produtos(I)}
-                    Linhas("View_Classe_Imposto_Operacao") = {Classes(I)}
-                    Venda.Controlador_Itens.Nova_Linha()
-                    Assert.True(Venda.Controlador_Itens.Linha.Acha_Produto(Produtos(I).Codigo))
-                    Venda.Controlador_Itens.Linha.Quantidade = 1D
-                    If Venda.Controlador_Itens.Lista.Count = 2 Then Venda.Controlador_Itens.Linha.Linha_Banco_Dados.CFOP_NF = "5949"
-                    Venda.Adiciona_Prod_Serv(True)
+                    Digitar(Venda, I, Linhas, If(Venda.Controlador_Itens.Lista.Count = 2, "5949", Nothing))
                 Next
                 Venda.Gravar()
                 Linhas("Prod_Serv") = Produtos
@@ -292,6 +313,33 @@ Public Class NFe_Testes
             End Sub, Linhas)
         Assert.Equal({11, 12, 0}, Servidor.Valores.Where(Function(V) V.ContainsKey("Ordem_CFOP_Prod_NF")).Select(Function(V) CInt(V("Ordem_CFOP_Prod_NF"))))
         Assert.Equal({"5102", "5405", "5949"}, Itens.Select(Function(I) I.CFOP_NF))
+    End Sub
+
+    ''' <summary>
+    ''' A sale to C2 (RJ, where P1's class has no operation: 001's own CFOP 5101), then on the same controller a new sale
+    ''' with no customer: its P1 takes the class of the branch's state (SP: 5102, ICMS 00 at 18 %), not C2's.
+    ''' </summary>
+    <Fact>
+    Public Sub Venda_Sem_Cliente_Apos_Outra_Usa_O_Estado_Da_Filial()
+        Dim Linhas = Cadastros_Venda()
+        Linhas("Cli_For") = {New Cli_For With {.Ordem = 6, .Estado = "RJ"}}
+        Dim Itens As New List(Of View_Movimento_Prod_Serv)
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                S9_Ambiente.Ambiente.Filial_Atual.Instancia = New Filiais With {.Ordem = 3, .UF = "SP"}
+                Dim Venda As New Classe_Movimento_Saida_Tela_Saida
+                Venda.Nova_Linha()
+                Venda.Controlador_Operacoes.Acha1_Movimento_Ordem(1)
+                Venda.Inicia_Cli_For(6)
+                Digitar(Venda, 0, Linhas)
+                Venda.Gravar()
+                Itens.Add(Venda.Controlador_Itens.Lista(0).Linha_Banco_Dados)
+                Venda.Nova_Linha()
+                Digitar(Venda, 0, Linhas)
+                Itens.Add(Venda.Controlador_Itens.Lista(0).Linha_Banco_Dados)
+            End Sub, Linhas)
+        Assert.Equal({13, 11}, Itens.Select(Function(I) I.Ordem_CFOP_Prod_NF))
+        Assert.Equal({"00", "18"}, {Itens(1).ICMS_CST_CSOSN, Itens(1).ICMS_Normal_Percentual.ToString("0")})
     End Sub
 
     <Fact>

@@ -947,7 +947,8 @@ Public MustInherit Class Classe_Movimento
 
     ''' <summary>
     ''' An item of a product with no CFOP yet takes the taxes of its product's tax class for the movement's operation and
-    ''' the addressee's state (Configura_Classe_Imposto; the branch's state when there is no addressee), kept by its key as
+    ''' the state of the movement's addressee (Ordem_Cli_For, read when the controller holds another; Configura_Classe_Imposto;
+    ''' the branch's state when the movement has no addressee), kept by its key as
     ''' the saves keep it, or the operation's own CFOP where the product has no class for them. A CFOP the item was given
     ''' (the XML import, its tax check, a copy to all) stays.
     ''' </summary>
@@ -956,7 +957,9 @@ Public MustInherit Class Classe_Movimento
         With Item.Linha_Banco_Dados
             If Operacao Is Nothing OrElse .Ordem_Prod_Serv.GetValueOrDefault() = 0 OrElse .Ordem_CFOP_Prod_NF <> 0 OrElse .Ordem_CFOP_Serv_NF <> 0 OrElse
                Not String.IsNullOrEmpty(.Codigo_CFOP_Prod_NF) OrElse Not String.IsNullOrEmpty(.CFOP_NF) Then Exit Sub
-            Dim Estado = If(Controlador_Cli_For.Linha?.Estado, "")
+            Dim Ordem_Cli_For = If(Linha Is Nothing, 0, Linha.Ordem_Cli_For)
+            If Ordem_Cli_For <> 0 AndAlso (Controlador_Cli_For.Linha Is Nothing OrElse Controlador_Cli_For.Linha.Ordem <> Ordem_Cli_For) Then Controlador_Cli_For.Acha1_Movimento_Ordem(Ordem_Cli_For)
+            Dim Estado = If(Ordem_Cli_For = 0, "", If(Controlador_Cli_For.Linha?.Estado, ""))
             Try
                 Item.Configura_Classe_Imposto(If(Estado.Trim() = "", Classe_Movimento_NFe.UF_Filial(), Estado), Operacao)
             Catch ex As S9_Excecao.Excecoes.Movimento.Imposto_Nao_Encontrado
