@@ -342,6 +342,39 @@ Public Class NFe_Testes
         Assert.Equal({"00", "18"}, {Itens(1).ICMS_CST_CSOSN, Itens(1).ICMS_Normal_Percentual.ToString("0")})
     End Sub
 
+    ''' <summary>
+    ''' A quote (005, no CFOP) of P1 to C1 in SP turned into a sale of 001: its item takes the sale's CFOP and taxes (5102,
+    ''' ICMS 00 at 18 %) and the sale's NF-e is built; given back in the sale's exchange, it takes the return's (003: 1202).
+    ''' </summary>
+    <Fact>
+    Public Sub Itens_Trazidos_De_Outra_Operacao_Levam_O_CFOP_Desta()
+        Dim Linhas = Cadastros_Venda()
+        Dim Venda As Classe_Movimento_Saida_Tela_Saida = Nothing
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                S9_Ambiente.Ambiente.Filial_Atual.Instancia = New Filiais With {.Ordem = 3, .UF = "SP", .CNPJ = "12345678000195"}
+                Venda = New Classe_Movimento_Saida_Tela_Saida
+                Venda.Nova_Linha()
+                Linhas("Operacoes") = {Operacoes(1)}
+                Venda.Controlador_Operacoes.Acha1_Movimento_Ordem(5)
+                Venda.Inicia_Cli_For(5)
+                Digitar(Venda, 0, Linhas)
+                Venda.Gravar()
+                Linhas("Operacoes") = {Operacoes(0)}
+                Linhas("View_Classe_Imposto_Operacao") = {Classes(0)}
+                Assert.Null(Venda.Efetua_Copia_Saida(Operacoes(0), True, False).Result)
+                Venda.Gravar()
+                Assert.Contains("certificado", Assert.Throws(Of InvalidOperationException)(Sub() Venda.Controlador_Movimento_NFe.Gerar_NFe_Movimento(S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe)).Message)
+                Linhas("Operacoes") = {Operacoes(2)}
+                Linhas("View_Classe_Imposto_Operacao") = {Classes(2)}
+                Venda.Configuracoes_Movimento.OPERACAO_ENTRADA_TROCA_SIMPLIFICADA = 3
+                Assert.Equal("", Venda.Adicionar_Prod_Serv_Troca_Simplificada(Venda.Controlador_Itens.Lista.Cast(Of Movimento_Item_Saida)()))
+            End Sub, Linhas)
+        Dim Vendido = Venda.Controlador_Itens.Lista(0).Linha_Banco_Dados
+        Assert.Equal({11, 14}, {Vendido, Venda.Lista_Prod_Serv_Devolvidos(0).Linha_Banco_Dados}.Select(Function(I) I.Ordem_CFOP_Prod_NF))
+        Assert.Equal(18D, Vendido.ICMS_Normal_Percentual)
+    End Sub
+
     <Fact>
     Public Sub Nota_Complementar_Refere_A_Nota_De_Origem()
         Dim Nota As New View_Movimento_Resumo_NFe With {.Modelo = "55", .Serie = "1", .Numero = 14, .Tipo_Movimento = "S", .Data_Emissao = New Date(2024, 5, 2)}

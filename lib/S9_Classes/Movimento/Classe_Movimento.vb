@@ -1221,13 +1221,16 @@ Public MustInherit Class Classe_Movimento
     ''' <summary>
     ''' Copies the items given (those not deleted) into the movement as new items, each validated as
     ''' one typed; an item refused stays out and is returned with the reason. A movement with no
-    ''' customer (supplier) yet takes the one given (a row with its key Ordem).
+    ''' customer (supplier) yet takes the one given (a row with its key Ordem). An item of a movement of another operation
+    ''' than this one's (its search row's) takes its CFOP and taxes as one typed (Copia_Item, Outra_Operacao).
     ''' </summary>
     Public Function Importar_Itens(Itens As IEnumerable(Of Movimento_Item), Cli_For As Object, Optional Manter_Estoque_Efetivado As Boolean = False) As Dictionary(Of Movimento_Item, Exception)
         If Linha.Ordem_Cli_For = 0 AndAlso Cli_For IsNot Nothing AndAlso CInt(Cli_For.Ordem) <> 0 Then Inicia_Cli_For(CInt(Cli_For.Ordem))
         Dim Erros As New Dictionary(Of Movimento_Item, Exception)
-        For Each Origem In Itens.Where(Function(I) Not I.Linha_Banco_Dados.Linha_Excluida).ToList()
-            Dim Novo = Copia_Item(Origem, Manter_Estoque_Efetivado)
+        Dim Lista = Itens.Where(Function(I) Not I.Linha_Banco_Dados.Linha_Excluida).ToList()
+        Dim Mesma_Operacao = Movimentos_Da_Operacao(Lista.Select(Function(I) I.Linha_Banco_Dados.Ordem_Movimento).Distinct().ToList())
+        For Each Origem In Lista
+            Dim Novo = Copia_Item(Origem, Manter_Estoque_Efetivado, Mesma_Operacao IsNot Nothing AndAlso Not Mesma_Operacao.Contains(Origem.Linha_Banco_Dados.Ordem_Movimento))
             Try
                 Controlador_Itens.Validar_Item(Novo)
                 Controlador_Itens.Lista_Adiciona_Linha(Novo)
@@ -1243,15 +1246,34 @@ Public MustInherit Class Classe_Movimento
     ''' <summary>
     ''' A new item of this movement with the product, quantities, prices and discounts of another movement's item. It
     ''' starts not effected in finance, nor in stock (its movement effects it, Efetiva_Estoque) unless Manter_Estoque_Efetivado:
-    ''' then it keeps the stock effected of the item copied.
+    ''' then it keeps the stock effected of the item copied. Outra_Operacao: the item comes from a movement of another
+    ''' operation, so it takes this movement's CFOP and taxes as one typed (Configura_CFOP_Item), not those it carries.
     ''' </summary>
-    Public Function Copia_Item(Origem As Movimento_Item, Optional Manter_Estoque_Efetivado As Boolean = False) As Movimento_Item
+    Public Function Copia_Item(Origem As Movimento_Item, Optional Manter_Estoque_Efetivado As Boolean = False, Optional Outra_Operacao As Boolean = False) As Movimento_Item
         Dim Novo = Controlador_Itens.Instanciar_Linha()
-        JaltaRio_Funcoes.Objetos.Transfere_Dados(Origem.Linha_Banco_Dados, Novo.Linha_Banco_Dados, {"Ordem", "Ordem_Movimento", "Numero_Linha", "Linha_Excluida"}, Nothing, True)
+        JaltaRio_Funcoes.Objetos.Transfere_Dados(Origem.Linha_Banco_Dados, Novo.Linha_Banco_Dados, {"Ordem", "Ordem_Movimento", "Numero_Linha", "Linha_Excluida"}.
+                                                 Concat(If(Outra_Operacao, Campos_CFOP_Impostos, {})).ToArray(), Nothing, True)
         If Not Manter_Estoque_Efetivado Then Novo.Linha_Banco_Dados.Estoque_Efetivado = 0
         Novo.Linha_Banco_Dados.Efetivado_Financeiro = False
         Novo.Controlador_Movimento_Item = Controlador_Itens
+        If Outra_Operacao Then Configura_CFOP_Item(Novo)
         Return Novo
+    End Function
+
+    ''' <summary>The fields of an item its operation and addressee give it (Configura_CFOP_Item): its CFOP and taxes.</summary>
+    Private Shared ReadOnly Campos_CFOP_Impostos As String() = {"Ordem_CFOP_Prod_NF", "Ordem_CFOP_Serv_NF", "Codigo_CFOP_Prod_NF", "Codigo_CFOP_Serv_NF", "Nome_CFOP_Prod_NF",
+                                                                 "Nome_CFOP_Serv_NF", "CFOP_NF", "ICMS_CST_CSOSN", "ICMS_Normal_Percentual", "IPI_CST"}
+
+    ''' <summary>
+    ''' Among the movements of the keys given, those of this movement's operation (by their search rows); Nothing when this
+    ''' movement has no operation yet.
+    ''' </summary>
+    Private Function Movimentos_Da_Operacao(Ordens As List(Of Integer)) As List(Of Integer)
+        If Controlador_Operacoes.Linha Is Nothing Then Return Nothing
+        Dim Operacao = Controlador_Operacoes.Linha.Ordem
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Return Contexto.Set(Of View_Movimento_Pesquisa)().Where(Function(V) Ordens.Contains(V.Ordem) AndAlso V.Ordem_Operacao = Operacao).Select(Function(V) V.Ordem).ToList()
+        End Using
     End Function
 #End Region
 

@@ -113,7 +113,7 @@ Public Class Classe_Movimento_Saida_Tela_Saida
     ''' <summary>
     ''' Adds the items of a sale the customer gives back to the exchange: each comes in as an item of
     ''' the return that refers to its sale (one return per sale, with the screen's entry operation of
-    ''' the exchange). An item already given back in this exchange is refused. Returns "" when every
+    ''' the exchange, whose CFOP and taxes it takes). An item already given back in this exchange is refused. Returns "" when every
     ''' item came in, else the message to show.
     ''' </summary>
     Public Function Adicionar_Prod_Serv_Troca_Simplificada(Itens As IEnumerable(Of Movimento_Item_Saida)) As String
@@ -126,7 +126,7 @@ Public Class Classe_Movimento_Saida_Tela_Saida
         For Each Da_Saida In Lista.GroupBy(Function(I) I.Linha_Banco_Dados.Ordem_Movimento)
             Dim Entrada = Entrada_Da_Saida(Da_Saida.Key)
             For Each Item In Da_Saida
-                Dim Devolvido = Entrada.Copia_Item(Item)
+                Dim Devolvido = Entrada.Copia_Item(Item, Outra_Operacao:=True)
                 Entrada.Controlador_Itens.Lista_Adiciona_Linha(Devolvido)
                 If Item.Linha_Banco_Dados.Ordem <> 0 Then _Itens_Devolvidos(Item.Linha_Banco_Dados.Ordem) = Devolvido
             Next
