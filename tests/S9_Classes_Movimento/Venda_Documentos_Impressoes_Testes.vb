@@ -56,6 +56,40 @@ Public Class Venda_Documentos_Impressoes_Testes
         End Try
     End Sub
 
+    ''' <summary>
+    ''' P1 (exit class for operation 001 in SP: CFOP 5102, ICMS 00 at 18 %) sold on the coupon screen reaches the printer
+    ''' with the CST and rate the sale keeps.
+    ''' </summary>
+    <Fact>
+    Public Sub Item_Do_Cupom_Vai_A_Impressora_Com_Os_Impostos_Da_Venda()
+        Dim Impressora As New Impressora_Gravando, Geral = S9_Ambiente.Ambiente.Fiscal.Geral.Instancia
+        Impressora_Fiscal.Instancia = Impressora
+        S9_Ambiente.Ambiente.Fiscal.Geral.Instancia = New S9_Ambiente.Ambiente.Fiscal.Geral With {.Ordem_Parametros_Fiscal = 1}
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {
+            {"Operacoes", {New Operacoes With {.Ordem = 1, .Tipo = "VND", .Entrada_Saida = "S"}}},
+            {"Prod_Serv", {New Prod_Serv With {.Ordem = 1, .Codigo = "P1", .Ordem_Classe_Imposto_Saida = 1}}},
+            {"View_Classe_Imposto_Operacao", {New View_Classe_Imposto_Operacao With {.Ordem_Classe_Imposto = 1, .Ordem_Operacao = 1, .Estados = "SP",
+                                                                                     .Ordem_CFOP_Prod_NF = 11, .ICMS_CST_CSOSN = "00", .ICMS_Percentual_Norm = 18D}}}}
+        Try
+            Consultas_Traduzidas_Testes.Servidor(
+                Sub()
+                    S9_Ambiente.Ambiente.Filial_Atual.Instancia = New Filiais With {.Ordem = 3, .UF = "SP"}
+                    Dim Venda As New Classe_Movimento_Saida_Tela_Saida_Fiscal
+                    Venda.Nova_Linha()
+                    Venda.Controlador_Operacoes.Acha1_Movimento_Ordem(1)
+                    Venda.Controlador_Itens.Nova_Linha()
+                    Assert.True(Venda.Controlador_Itens.Linha.Acha_Produto("P1"))
+                    Venda.Controlador_Itens.Linha.Quantidade = 1D
+                    Venda.Adiciona_Prod_Serv(True)
+                    Assert.Equal(11, Venda.Controlador_Itens.Lista.Single().Linha_Banco_Dados.Ordem_CFOP_Prod_NF)
+                End Sub, Linhas)
+            Assert.Equal({"Abre", "Item P1 1 0 00 18"}, Impressora.Comandos)
+        Finally
+            Impressora_Fiscal.Instancia = Nothing
+            S9_Ambiente.Ambiente.Fiscal.Geral.Instancia = Geral
+        End Try
+    End Sub
+
     ''' <summary>A fiscal printer that writes down the coupon's commands and closes it as told.</summary>
     Private Class Impressora_Gravando
         Implements IImpressorasFiscais
@@ -81,7 +115,7 @@ Public Class Venda_Documentos_Impressoes_Testes
             Comandos.Add("Abre")
         End Sub
         Public Sub Vende_Item(Codigo As String, Descricao As String, Situacao_Tributaria As String, Aliquota As Decimal, Quantidade As Decimal, Valor_Unitario As Decimal, Desconto As Decimal) Implements IImpressorasFiscais.Vende_Item
-            Comandos.Add("Item " & Codigo & " " & Quantidade & " " & Valor_Unitario)
+            Comandos.Add("Item " & Codigo & " " & Quantidade & " " & Valor_Unitario & If(Situacao_Tributaria Is Nothing, "", " " & Situacao_Tributaria & " " & Aliquota))
         End Sub
         Public Sub Totaliza_Cupom(Desconto As Decimal) Implements IImpressorasFiscais.Totaliza_Cupom
             Comandos.Add("Totaliza " & Desconto)
