@@ -9,7 +9,8 @@ Imports S9_Classe_Dados
 ''' Runs the program's own data access with no server: while it is in use, a connection to the server "sem_servidor"
 ''' (Conexao) is taken as open and its database as existing; every query Entity Framework sends on it is kept in
 ''' Comandos, as SQL Server would get it (its values in Valores: an insert's by column, with the new key as Ordem), and
-''' answered with no rows (a query of one table given rows in Linhas, with all of them, whatever it filters); a save's
+''' answered with no rows (a query of one table given rows in Linhas, with all of them, whatever it filters; a join of a
+''' table given rows under its name and " JOIN", rows named as the join's columns, the same); a save's
 ''' row inserted gets a new key, the others are taken as written.
 ''' </summary>
 Public Class Sem_Servidor
@@ -95,8 +96,9 @@ Public Class Sem_Servidor
             Tabela.Columns.Add("C1")
             Tabela.Rows.Add(DBNull.Value)
         Else
-            Dim Lida = Regex.Match(Sql, "FROM \[dbo\]\.\[(\w+)\] AS \[Extent1\]")
-            If Lida.Success AndAlso Not Sql.Contains(" JOIN ") AndAlso Linhas.ContainsKey(Lida.Groups(1).Value) Then Preencher(Tabela, Sql, Linhas(Lida.Groups(1).Value).Cast(Of Object)().ToList())
+            Dim Lida = Regex.Match(Sql, "FROM\s+\[dbo\]\.\[(\w+)\] AS \[Extent1\]")
+            Dim Chave = Lida.Groups(1).Value & If(Sql.Contains(" JOIN "), " JOIN", "")
+            If Lida.Success AndAlso Linhas.ContainsKey(Chave) Then Preencher(Tabela, Sql, Linhas(Chave).Cast(Of Object)().ToList())
         End If
         Return Tabela.CreateDataReader()
     End Function

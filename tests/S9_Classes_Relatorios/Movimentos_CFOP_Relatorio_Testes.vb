@@ -56,4 +56,28 @@ Public Class Movimentos_CFOP_Relatorio_Testes
         Assert.Contains(Comandos, Function(C) C.Contains("FROM [dbo].[CFOP]"))
     End Sub
 
+    ''' <summary>
+    ''' An entry imported from an XML note keeps its item's CFOP by its code only (CFOP_NF 1102, no key): the entries by
+    ''' CFOP list it under that code and its name, item by item (Amplo) and one line per movement (Normal).
+    ''' </summary>
+    <Fact>
+    Public Sub Item_Com_O_CFOP_So_Pelo_Codigo_E_Listado_Sob_Ele()
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {
+            {"Movimento JOIN", {New With {.Ordem = 7, .Sequencia = 7, .Data = #5/10/2026#, .Efetivado_Estoque = True, .Desefetivado_Estoque = False,
+                                          .Efetivado_Financeiro = False, .Nome = "F1", .Codigo = "P1", .Nome1 = "Produto 1", .Quantidade = 2D,
+                                          .Preco_Total_Com_Desconto = 20D, .Ordem_CFOP_Prod_NF = 0, .Ordem_CFOP_Serv_NF = 0, .CFOP_NF = "1102"}}},
+            {"CFOP", {New S9_Classe_Dados.CFOP With {.Ordem = 11, .Codigo = "1102", .Nome = "Compra para comercialização"}}}}
+        For Each Layout In {"Amplo", "Normal"}
+            Dim Relatorio = Controlador(Layout)
+            Relatorio.Situacao_Nfes = "Em_Aberto"
+            Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                     Relatorio.Detalhe_Filial.Desabilita_Buscas = True
+                                                     Relatorio.Detalhe_Filial.Valor_Salvar = 3
+                                                     Relatorio.Pesquisar_Movimentos()
+                                                 End Sub, Linhas)
+            Assert.Equal({"1102 7 2 20"}, Texto(Relatorio.Lista))
+            Assert.Equal("Compra para comercialização", Relatorio.Lista.Single().Nome_CFOP)
+        Next
+    End Sub
+
 End Class

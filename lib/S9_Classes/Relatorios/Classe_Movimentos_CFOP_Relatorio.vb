@@ -143,18 +143,20 @@ Public Class Classe_Movimentos_CFOP_Relatorio
                 ToDictionary(Function(G) G.Key, Function(G) If(G.FirstOrDefault(Function(D) Not D.Documento_Cancelado), G.First()))
             Dim CFOPs = Contexto.Set(Of CFOP)().AsNoTracking().ToList()
             Dim Nomes_CFOP = CFOPs.GroupBy(Function(F) F.Codigo).ToDictionary(Function(G) G.Key, Function(G) G.First().Nome)
-            ' The items keep their CFOP by its key (Ordem_CFOP_Prod_NF, else Ordem_CFOP_Serv_NF), as the tax class gives it.
+            ' The items keep their CFOP by its key (Ordem_CFOP_Prod_NF, else Ordem_CFOP_Serv_NF), as the tax class gives it;
+            ' one with no key (an entry imported from an XML note) by its code only (CFOP_NF).
             Dim Por_Ordem = CFOPs.ToDictionary(Function(F) F.Ordem)
             Return Lidos.Select(Function(L)
                                     Dim Nota As Movimento_Documentos_Fiscais = Nothing
                                     Notas.TryGetValue(L.Ordem, Nota)
                                     Dim Do_Item As CFOP = Nothing
                                     If Not Por_Ordem.TryGetValue(L.Ordem_CFOP_Prod_NF, Do_Item) Then Por_Ordem.TryGetValue(L.Ordem_CFOP_Serv_NF, Do_Item)
+                                    Dim Nome_Nota = If(L.CFOP_NF IsNot Nothing AndAlso Nomes_CFOP.ContainsKey(L.CFOP_NF), Nomes_CFOP(L.CFOP_NF), "")
                                     Return New Linha_Movimentos_CFOP With {
                                         .Ordem_Movimento = L.Ordem, .Sequencia = L.Sequencia, .Data_Movimento = L.Data, .Cli_For = L.Nome,
                                         .Codigo = L.Codigo, .Produto = L.Produto, .Quantidade = L.Quantidade, .Valor = L.Preco_Total_Com_Desconto,
-                                        .CFOP = If(Do_Item Is Nothing, "", Do_Item.Codigo), .Nome_CFOP = If(Do_Item Is Nothing, "", Do_Item.Nome),
-                                        .CFOP_Nota = L.CFOP_NF, .Nome_CFOP_Nota = If(L.CFOP_NF IsNot Nothing AndAlso Nomes_CFOP.ContainsKey(L.CFOP_NF), Nomes_CFOP(L.CFOP_NF), ""),
+                                        .CFOP = If(Do_Item Is Nothing, If(L.CFOP_NF, ""), Do_Item.Codigo), .Nome_CFOP = If(Do_Item Is Nothing, Nome_Nota, Do_Item.Nome),
+                                        .CFOP_Nota = L.CFOP_NF, .Nome_CFOP_Nota = Nome_Nota,
                                         .Data_Nota = If(Nota Is Nothing, Nothing, Nota.Data_Emissao),
                                         .Situacao_Nota = If(Nota Is Nothing, "Em_Aberto", If(Nota.Documento_Cancelado, "Cancelada", "Fechada")),
                                         .Estoque_Efetivado = L.Efetivado_Estoque.GetValueOrDefault() AndAlso Not L.Desefetivado_Estoque,
