@@ -66,23 +66,15 @@ Public Class Classe_Movimento_Saida_Tela_Saida_Fiscal
         End Get
     End Property
 
-    ''' <summary>
-    ''' On a coupon sale the item joins the sale (checked, with its taxes) and is registered on the coupon with them; an item
-    ''' the printer refuses is not kept: it leaves the sale and stays the item being entered, as it was.
-    ''' </summary>
+    ''' <summary>On a coupon sale the item is checked, given its CFOP and taxes and registered on the coupon with them before it joins the sale, so an item the printer refuses is not kept.</summary>
     Public Overrides Sub Adiciona_Prod_Serv(Validar As Boolean)
-        MyBase.Adiciona_Prod_Serv(Validar)
-        If Not Emite_Cupom_Fiscal Then Exit Sub
-        Dim Item = Controlador_Itens.Linha
-        Try
-            Registra_Item_Cupom_Fiscal(Item)
-        Catch
-            Controlador_Itens.Marca_Linha_Excluida(Item)
-            Item.Linha_Banco_Dados.Numero_Linha = 0
-            Controlador_Itens.Linha = Item
-            Calcula_Campos_Totalizadores(Nothing)
-            Throw
-        End Try
+        Dim Cupom = Emite_Cupom_Fiscal
+        If Cupom Then
+            If Validar Then Controlador_Itens.Validar_Item(Controlador_Itens.Linha, True)
+            Configura_CFOP_Item(Controlador_Itens.Linha)
+            Registra_Item_Cupom_Fiscal(Controlador_Itens.Linha)
+        End If
+        MyBase.Adiciona_Prod_Serv(Validar AndAlso Not Cupom)
     End Sub
 
     ''' <summary>

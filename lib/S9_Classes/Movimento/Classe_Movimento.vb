@@ -952,7 +952,7 @@ Public MustInherit Class Classe_Movimento
     ''' the saves keep it, or the operation's own CFOP where the product has no class for them. A CFOP the item was given
     ''' (the XML import, its tax check, a copy to all) stays.
     ''' </summary>
-    Private Sub Configura_CFOP_Item(Item As Movimento_Item)
+    Protected Sub Configura_CFOP_Item(Item As Movimento_Item)
         Dim Operacao = Controlador_Operacoes.Linha
         With Item.Linha_Banco_Dados
             If Operacao Is Nothing OrElse .Ordem_Prod_Serv.GetValueOrDefault() = 0 OrElse .Ordem_CFOP_Prod_NF <> 0 OrElse .Ordem_CFOP_Serv_NF <> 0 OrElse
