@@ -728,9 +728,7 @@ Public MustInherit Class Classe_Movimento
         ' current employee takes it now when it was free, or waits in its queue.
         Controlador_Checkout.Tomar_Movimento(Linha.Ordem)
         Ler_Operacao_Pesquisa()
-        If Linha.Ordem_Cli_For <> 0 AndAlso (Controlador_Cli_For.Linha Is Nothing OrElse Controlador_Cli_For.Linha.Ordem <> Linha.Ordem_Cli_For) Then
-            Controlador_Cli_For.Acha1_Movimento_Ordem(Linha.Ordem_Cli_For)
-        End If
+        Ler_Cli_For_Do_Movimento()
         Guardar_Linha_Original()
         If Linha.Ordem_Filial <> 0 AndAlso Controlador_Operacoes IsNot Nothing Then RaiseEvent Concluiu_Acha1_Operacao()
         Movimento_Alterado = False
@@ -957,9 +955,8 @@ Public MustInherit Class Classe_Movimento
         With Item.Linha_Banco_Dados
             If Operacao Is Nothing OrElse .Ordem_Prod_Serv.GetValueOrDefault() = 0 OrElse .Ordem_CFOP_Prod_NF <> 0 OrElse .Ordem_CFOP_Serv_NF <> 0 OrElse
                Not String.IsNullOrEmpty(.Codigo_CFOP_Prod_NF) OrElse Not String.IsNullOrEmpty(.CFOP_NF) Then Exit Sub
-            Dim Ordem_Cli_For = If(Linha Is Nothing, 0, Linha.Ordem_Cli_For)
-            If Ordem_Cli_For <> 0 AndAlso (Controlador_Cli_For.Linha Is Nothing OrElse Controlador_Cli_For.Linha.Ordem <> Ordem_Cli_For) Then Controlador_Cli_For.Acha1_Movimento_Ordem(Ordem_Cli_For)
-            Dim Estado = If(Ordem_Cli_For = 0, "", If(Controlador_Cli_For.Linha?.Estado, ""))
+            Ler_Cli_For_Do_Movimento()
+            Dim Estado = If(Linha Is Nothing OrElse Linha.Ordem_Cli_For = 0, "", If(Controlador_Cli_For.Linha?.Estado, ""))
             Try
                 Item.Configura_Classe_Imposto(If(Estado.Trim() = "", Classe_Movimento_NFe.UF_Filial(), Estado), Operacao)
             Catch ex As S9_Excecao.Excecoes.Movimento.Imposto_Nao_Encontrado
@@ -967,6 +964,13 @@ Public MustInherit Class Classe_Movimento
                 .Ordem_CFOP_Serv_NF = Operacao.Ordem_CFOP_Serv_NF
             End Try
         End With
+    End Sub
+
+    ''' <summary>Reads the movement's addressee (Ordem_Cli_For) into Controlador_Cli_For when the controller holds another.</summary>
+    Private Sub Ler_Cli_For_Do_Movimento()
+        If Linha IsNot Nothing AndAlso Linha.Ordem_Cli_For <> 0 AndAlso (Controlador_Cli_For.Linha Is Nothing OrElse Controlador_Cli_For.Linha.Ordem <> Linha.Ordem_Cli_For) Then
+            Controlador_Cli_For.Acha1_Movimento_Ordem(Linha.Ordem_Cli_For)
+        End If
     End Sub
 
     Private Sub Verifica_Movimento_Nao_Efetivado()
