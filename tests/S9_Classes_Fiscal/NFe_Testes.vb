@@ -261,12 +261,12 @@ Public Class NFe_Testes
         New View_Classe_Imposto_Operacao With {.Ordem_Classe_Imposto = 2, .Ordem_Operacao = 1, .Estados = "SP", .Ordem_CFOP_Prod_NF = 12},
         New View_Classe_Imposto_Operacao With {.Ordem_Classe_Imposto = 3, .Ordem_Operacao = 3, .Estados = "SP", .Ordem_CFOP_Prod_NF = 14}}
     ''' <summary>The operations 001 sale (its own CFOP 5101), 005 quote and 003 return of sale.</summary>
-    Private Shared ReadOnly Operacoes As Operacoes() = {New Operacoes With {.Ordem = 1, .Nome = "Venda de mercadoria", .Entrada_Saida = "S", .Ordem_CFOP_Prod_NF = 13},
+    Private Shared ReadOnly Operacoes As Operacoes() = {New Operacoes With {.Ordem = 1, .Nome = "Venda de mercadoria", .Tipo = "VND", .Entrada_Saida = "S", .Ordem_CFOP_Prod_NF = 13},
                                                         New Operacoes With {.Ordem = 5, .Nome = "Orçamento", .Entrada_Saida = "S"},
                                                         New Operacoes With {.Ordem = 3, .Nome = "Devolução de venda", .Entrada_Saida = "E"}}
 
     ''' <summary>The rows the server holds for a sale: operation 001, C1 (SP), the NCM and the CFOPs.</summary>
-    Private Shared Function Cadastros_Venda() As Dictionary(Of String, IEnumerable)
+    Friend Shared Function Cadastros_Venda() As Dictionary(Of String, IEnumerable)
         Return New Dictionary(Of String, IEnumerable) From {
             {"Operacoes", {Operacoes(0)}}, {"Cli_For", {New Cli_For With {.Ordem = 5, .Estado = "SP"}}}, {"NCM", {New NCM With {.Ordem = 1, .Codigo = "96081000"}}},
             {"CFOP", {New CFOP With {.Ordem = 11, .Codigo = "5102"}, New CFOP With {.Ordem = 12, .Codigo = "5405"}, New CFOP With {.Ordem = 13, .Codigo = "5101"}, New CFOP With {.Ordem = 14, .Codigo = "1202"}}}}
@@ -276,7 +276,7 @@ Public Class NFe_Testes
     ''' Types one unit of the product I (given CFOP_NF, when not Nothing) as the item header does; the server answers with all
     ''' its rows: it holds the product and its class's operation for the sale's operation, if any.
     ''' </summary>
-    Private Shared Sub Digitar(Venda As Classe_Movimento_Saida_Tela_Saida, I As Integer, Linhas As Dictionary(Of String, IEnumerable), Optional CFOP_NF As String = Nothing)
+    Friend Shared Sub Digitar(Venda As Classe_Movimento_Saida_Tela_Saida, I As Integer, Linhas As Dictionary(Of String, IEnumerable), Optional CFOP_NF As String = Nothing)
         Linhas("Prod_Serv") = {Produtos(I)}
         Linhas("View_Classe_Imposto_Operacao") = Classes.Where(Function(C) C.Ordem_Classe_Imposto = Produtos(I).Ordem_Classe_Imposto_Saida AndAlso C.Ordem_Operacao = Venda.Controlador_Operacoes.Linha.Ordem).ToList()
         Venda.Controlador_Itens.Nova_Linha()

@@ -65,11 +65,7 @@ Public Class Venda_Documentos_Impressoes_Testes
         Dim Impressora As New Impressora_Gravando, Geral = S9_Ambiente.Ambiente.Fiscal.Geral.Instancia
         Impressora_Fiscal.Instancia = Impressora
         S9_Ambiente.Ambiente.Fiscal.Geral.Instancia = New S9_Ambiente.Ambiente.Fiscal.Geral With {.Ordem_Parametros_Fiscal = 1}
-        Dim Linhas As New Dictionary(Of String, IEnumerable) From {
-            {"Operacoes", {New Operacoes With {.Ordem = 1, .Tipo = "VND", .Entrada_Saida = "S"}}},
-            {"Prod_Serv", {New Prod_Serv With {.Ordem = 1, .Codigo = "P1", .Ordem_Classe_Imposto_Saida = 1}}},
-            {"View_Classe_Imposto_Operacao", {New View_Classe_Imposto_Operacao With {.Ordem_Classe_Imposto = 1, .Ordem_Operacao = 1, .Estados = "SP",
-                                                                                     .Ordem_CFOP_Prod_NF = 11, .ICMS_CST_CSOSN = "00", .ICMS_Percentual_Norm = 18D}}}}
+        Dim Linhas = NFe_Testes.Cadastros_Venda()
         Try
             Consultas_Traduzidas_Testes.Servidor(
                 Sub()
@@ -77,10 +73,7 @@ Public Class Venda_Documentos_Impressoes_Testes
                     Dim Venda As New Classe_Movimento_Saida_Tela_Saida_Fiscal
                     Venda.Nova_Linha()
                     Venda.Controlador_Operacoes.Acha1_Movimento_Ordem(1)
-                    Venda.Controlador_Itens.Nova_Linha()
-                    Assert.True(Venda.Controlador_Itens.Linha.Acha_Produto("P1"))
-                    Venda.Controlador_Itens.Linha.Quantidade = 1D
-                    Venda.Adiciona_Prod_Serv(True)
+                    NFe_Testes.Digitar(Venda, 0, Linhas)
                     Assert.Equal(11, Venda.Controlador_Itens.Lista.Single().Linha_Banco_Dados.Ordem_CFOP_Prod_NF)
                 End Sub, Linhas)
             Assert.Equal({"Abre", "Item P1 1 0 00 18"}, Impressora.Comandos)
