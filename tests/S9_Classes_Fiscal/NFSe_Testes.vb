@@ -34,6 +34,31 @@ Public Class NFSe_Testes
     End Sub
 
     ''' <summary>
+    ''' S1, a service, typed on a sale (1 x 150,00) counts in the sale's services and is saved with its type, so the RPS the
+    ''' server's services of the sale give is built with the sale's NFS-e data (14.01 at 5 %): 150,00, ISS 7,50.
+    ''' </summary>
+    <Fact>
+    Public Sub Servico_Digitado_Na_Venda_Vai_Ao_RPS()
+        Dim Linhas = NFe_Testes.Cadastros_Venda()
+        Dim Servico = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Tipos_Prod_Serv.Servico))
+        Dim XML As XDocument = Nothing
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Venda = NFe_Testes.Venda_A_C1()
+                NFe_Testes.Digitar(Venda, 2, Linhas, Quantidade:=1D, Preco_Unitario:=150D)
+                Venda.Gravar()
+                Assert.Equal({150D, 0D}, {Venda.Linha.Preco_Total_Serv_Sem_Desconto_Somado, Venda.Linha.Preco_Total_Prod_Sem_Desconto_Somado})
+                Linhas("Movimento") = {Venda.Linha}
+                Linhas("View_Movimento_Prod_Serv") = Venda.Controlador_Itens.Lista.Select(Function(I) I.Linha_Banco_Dados).Where(Function(I) I.Tipo = Servico).ToList()
+                Linhas("Movimento_Dados_NFSe") = {New Movimento_Dados_NFSe With {.Ordem_Movimento = Venda.Linha.Ordem, .Item_Lista_Servico = "14.01", .Aliquota_ISS = 5D}}
+                XML = XDocument.Parse(New Classe_Movimento_NFSe().Gerar_RPS_Movimento(Venda.Linha.Ordem))
+            End Sub, Linhas)
+        Assert.Equal(Servico, Servidor.Valores.Single(Function(V) V.ContainsKey("Ordem_Prod_Serv"))("Tipo"))
+        Dim N As XNamespace = Classe_Movimento_NFSe.Namespace_ABRASF
+        Assert.Equal({"150.00", "7.50"}, {XML.Descendants(N + "ValorServicos").Single().Value, XML.Descendants(N + "ValorIss").Single().Value})
+    End Sub
+
+    ''' <summary>
     ''' Two movements in a row on one screen: the NFS-e data opened for the second (its number written on the data row
     ''' held, then given to the controller, as the movement screens do) are new, not the first's item 14.01 and ISS 5 %.
     ''' </summary>

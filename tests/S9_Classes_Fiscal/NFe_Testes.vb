@@ -252,9 +252,10 @@ Public Class NFe_Testes
         Assert.DoesNotContain(Servidor.Comandos, Function(C) C.StartsWith("UPDATE"))
     End Sub
 
-    ''' <summary>P1 (exit tax class 1, entry class 3) and P2 (exit class 2).</summary>
+    ''' <summary>P1 (exit tax class 1, entry class 3), P2 (exit class 2) and S1, a service with no class.</summary>
     Private Shared ReadOnly Produtos As Prod_Serv() = {New Prod_Serv With {.Ordem = 1, .Codigo = "P1", .Ordem_Classe_Imposto_Saida = 1, .Ordem_Classe_Imposto_Entrada = 3, .Ordem_NCM = 1},
-                                                      New Prod_Serv With {.Ordem = 2, .Codigo = "P2", .Ordem_Classe_Imposto_Saida = 2, .Ordem_NCM = 1}}
+                                                      New Prod_Serv With {.Ordem = 2, .Codigo = "P2", .Ordem_Classe_Imposto_Saida = 2, .Ordem_NCM = 1},
+                                                      New Prod_Serv With {.Ordem = 9, .Codigo = "S1", .Nome = "Conserto", .Tipo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Tipos_Prod_Serv.Servico))}}
     ''' <summary>The classes' operations in SP: 001 gives P1 5102 (ICMS 00 at 18 %) and P2 5405; 003 gives P1 1202.</summary>
     Private Shared ReadOnly Classes As View_Classe_Imposto_Operacao() = {
         New View_Classe_Imposto_Operacao With {.Ordem_Classe_Imposto = 1, .Ordem_Operacao = 1, .Estados = "SP", .Ordem_CFOP_Prod_NF = 11, .ICMS_CST_CSOSN = "00", .ICMS_Percentual_Norm = 18D},
@@ -272,16 +273,28 @@ Public Class NFe_Testes
             {"CFOP", {New CFOP With {.Ordem = 11, .Codigo = "5102"}, New CFOP With {.Ordem = 12, .Codigo = "5405"}, New CFOP With {.Ordem = 13, .Codigo = "5101"}, New CFOP With {.Ordem = 14, .Codigo = "1202"}}}}
     End Function
 
+    ''' <summary>A new sale of operation 001 to C1 (SP), in the branch of SP, as the sale screen starts it.</summary>
+    Friend Shared Function Venda_A_C1() As Classe_Movimento_Saida_Tela_Saida
+        S9_Ambiente.Ambiente.Filial_Atual.Instancia = New Filiais With {.Ordem = 3, .UF = "SP", .CNPJ = "12345678000195"}
+        Dim Venda As New Classe_Movimento_Saida_Tela_Saida
+        Venda.Nova_Linha()
+        Venda.Controlador_Operacoes.Acha1_Movimento_Ordem(1)
+        Venda.Inicia_Cli_For(5)
+        Return Venda
+    End Function
+
     ''' <summary>
-    ''' Types one unit of the product I (given CFOP_NF, when not Nothing) as the item header does; the server answers with all
-    ''' its rows: it holds the product and its class's operation for the sale's operation, if any.
+    ''' Types the product I (given CFOP_NF, when not Nothing), one unit or Quantidade at Preco_Unitario, as the item header does;
+    ''' the server answers with all its rows: it holds the product and its class's operation for the sale's operation, if any.
     ''' </summary>
-    Friend Shared Sub Digitar(Venda As Classe_Movimento_Saida_Tela_Saida, I As Integer, Linhas As Dictionary(Of String, IEnumerable), Optional CFOP_NF As String = Nothing)
+    Friend Shared Sub Digitar(Venda As Classe_Movimento_Saida_Tela_Saida, I As Integer, Linhas As Dictionary(Of String, IEnumerable), Optional CFOP_NF As String = Nothing,
+                              Optional Quantidade As Decimal = 1D, Optional Preco_Unitario As Decimal = 0D)
         Linhas("Prod_Serv") = {Produtos(I)}
         Linhas("View_Classe_Imposto_Operacao") = Classes.Where(Function(C) C.Ordem_Classe_Imposto = Produtos(I).Ordem_Classe_Imposto_Saida AndAlso C.Ordem_Operacao = Venda.Controlador_Operacoes.Linha.Ordem).ToList()
         Venda.Controlador_Itens.Nova_Linha()
         Assert.True(Venda.Controlador_Itens.Linha.Acha_Produto(Produtos(I).Codigo))
-        Venda.Controlador_Itens.Linha.Quantidade = 1D
+        Venda.Controlador_Itens.Linha.Quantidade = Quantidade
+        Venda.Controlador_Itens.Linha.Preco_Unitario = Preco_Unitario
         If CFOP_NF IsNot Nothing Then Venda.Controlador_Itens.Linha.Linha_Banco_Dados.CFOP_NF = CFOP_NF
         Venda.Adiciona_Prod_Serv(True)
     End Sub
@@ -297,11 +310,7 @@ Public Class NFe_Testes
         Dim Itens As List(Of View_Movimento_Prod_Serv) = Nothing
         Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
             Sub()
-                S9_Ambiente.Ambiente.Filial_Atual.Instancia = New Filiais With {.Ordem = 3, .UF = "SP", .CNPJ = "12345678000195"}
-                Dim Venda As New Classe_Movimento_Saida_Tela_Saida
-                Venda.Nova_Linha()
-                Venda.Controlador_Operacoes.Acha1_Movimento_Ordem(1)
-                Venda.Inicia_Cli_For(5)
+                Dim Venda = Venda_A_C1()
                 For Each I In {0, 1, 0}
                     Digitar(Venda, I, Linhas, If(Venda.Controlador_Itens.Lista.Count = 2, "5949", Nothing))
                 Next
@@ -313,6 +322,31 @@ Public Class NFe_Testes
             End Sub, Linhas)
         Assert.Equal({11, 12, 0}, Servidor.Valores.Where(Function(V) V.ContainsKey("Ordem_CFOP_Prod_NF")).Select(Function(V) CInt(V("Ordem_CFOP_Prod_NF"))))
         Assert.Equal({"5102", "5405", "5949"}, Itens.Select(Function(I) I.CFOP_NF))
+    End Sub
+
+    ''' <summary>
+    ''' P1 typed on a sale to C1, 2 x 10,00: its ICMS (00 at 18 %) has base 20,00 and value 3,60 in the item saved and in the
+    ''' NF-e built from the sale's items, in the item's ICMS00 and the note's totals.
+    ''' </summary>
+    <Fact>
+    Public Sub Item_Digitado_Leva_A_Base_E_O_Valor_Do_ICMS_A_Nota()
+        Dim Linhas = Cadastros_Venda()
+        Dim Itens As List(Of View_Movimento_Prod_Serv) = Nothing
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Venda = Venda_A_C1()
+                Digitar(Venda, 0, Linhas, Quantidade:=2D, Preco_Unitario:=10D)
+                Venda.Gravar()
+                Itens = Venda.Controlador_Itens.Lista.Select(Function(I) I.Linha_Banco_Dados).ToList()
+            End Sub, Linhas)
+        Dim Gravado = Servidor.Valores.Single(Function(V) V.ContainsKey("ICMS_Normal_Base"))
+        Assert.Equal({20D, 3.6D}, {CDec(Gravado("ICMS_Normal_Base")), CDec(Gravado("ICMS_Normal_Valor"))})
+        Dim Nota As New View_Movimento_Resumo_NFe With {.Modelo = "55", .Serie = "1", .Numero = 16, .Tipo_Movimento = "S", .Data_Emissao = New Date(2026, 12, 1)}
+        Dim XML = Montar_XML_NFe(Nota, "SP", "12345678000195", "Loja", "", Nothing, Itens, "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, False, Com_NCM)
+        Dim N As XNamespace = Namespace_NFe
+        For Each Grupo In {XML.Descendants(N + "ICMS00").Single(), XML.Descendants(N + "ICMSTot").Single()}
+            Assert.Equal({"20.00", "3.60"}, {Grupo.Element(N + "vBC").Value, Grupo.Element(N + "vICMS").Value})
+        Next
     End Sub
 
     ''' <summary>

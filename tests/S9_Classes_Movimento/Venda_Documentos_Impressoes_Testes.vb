@@ -62,7 +62,43 @@ Public Class Venda_Documentos_Impressoes_Testes
     ''' </summary>
     <Fact>
     Public Sub Item_Do_Cupom_Vai_A_Impressora_Com_Os_Impostos_Da_Venda()
-        Dim Impressora As New Impressora_Gravando, Geral = S9_Ambiente.Ambiente.Fiscal.Geral.Instancia
+        Dim Impressora As New Impressora_Gravando
+        Na_Tela_De_Cupom(Impressora,
+            Sub(Venda, Linhas)
+                NFe_Testes.Digitar(Venda, 0, Linhas)
+                Assert.Equal(11, Venda.Controlador_Itens.Lista.Single().Linha_Banco_Dados.Ordem_CFOP_Prod_NF)
+            End Sub)
+        Assert.Equal({"Abre", "Item P1 1 0 00 18"}, Impressora.Comandos)
+    End Sub
+
+    ''' <summary>
+    ''' Two coupon sales in a row on one coupon screen's controller: each, saved once its coupon is closed (Fechar_Cupom_Fiscal),
+    ''' then followed by a new sale, opens its own coupon with its first item and closes it in the printer; the new sale's
+    ''' coupon has no number yet.
+    ''' </summary>
+    <Fact>
+    Public Sub Cada_Venda_Da_Tela_De_Cupom_Abre_E_Fecha_O_Seu_Cupom()
+        Dim Impressora As New Impressora_Gravando With {.Resposta_Fechamento = True}
+        Na_Tela_De_Cupom(Impressora,
+            Sub(Venda, Linhas)
+                For Each Vez In {1, 2}
+                    NFe_Testes.Digitar(Venda, 0, Linhas)
+                    Assert.True(S9_Telas.Modulo_Movimento_Saida.Fechar_Cupom_Fiscal(Nothing, Venda))
+                    Venda.Gravar()
+                    Venda.Nova_Linha()
+                Next
+                Assert.Null(Venda.Linha_Cupom.Numero)
+            End Sub)
+        Dim Cupom = {"Abre", "Item P1 1 0 00 18", "Totaliza 0", "Fecha "}
+        Assert.Equal(Cupom.Concat(Cupom), Impressora.Comandos)
+    End Sub
+
+    ''' <summary>
+    ''' Runs a sale of operation 001 on the coupon screen's controller (the branch in SP, the printer given installed and the
+    ''' fiscal parameters set) with the rows the server holds for a sale (NFe_Testes.Cadastros_Venda).
+    ''' </summary>
+    Private Shared Sub Na_Tela_De_Cupom(Impressora As Impressora_Gravando, Acao As Action(Of Classe_Movimento_Saida_Tela_Saida_Fiscal, Dictionary(Of String, IEnumerable)))
+        Dim Geral = S9_Ambiente.Ambiente.Fiscal.Geral.Instancia
         Impressora_Fiscal.Instancia = Impressora
         S9_Ambiente.Ambiente.Fiscal.Geral.Instancia = New S9_Ambiente.Ambiente.Fiscal.Geral With {.Ordem_Parametros_Fiscal = 1}
         Dim Linhas = NFe_Testes.Cadastros_Venda()
@@ -73,10 +109,8 @@ Public Class Venda_Documentos_Impressoes_Testes
                     Dim Venda As New Classe_Movimento_Saida_Tela_Saida_Fiscal
                     Venda.Nova_Linha()
                     Venda.Controlador_Operacoes.Acha1_Movimento_Ordem(1)
-                    NFe_Testes.Digitar(Venda, 0, Linhas)
-                    Assert.Equal(11, Venda.Controlador_Itens.Lista.Single().Linha_Banco_Dados.Ordem_CFOP_Prod_NF)
+                    Acao(Venda, Linhas)
                 End Sub, Linhas)
-            Assert.Equal({"Abre", "Item P1 1 0 00 18"}, Impressora.Comandos)
         Finally
             Impressora_Fiscal.Instancia = Nothing
             S9_Ambiente.Ambiente.Fiscal.Geral.Instancia = Geral

@@ -33,6 +33,14 @@ Public Class Classe_Movimento_Saida_Tela_Saida_Fiscal
         MyBase.New(False, Tipo_Tela)
     End Sub
 
+    ''' <summary>A new sale starts a new coupon: none totalled, closed or numbered yet.</summary>
+    Public Overrides Sub Nova_Linha()
+        MyBase.Nova_Linha()
+        _Cupom_Totalizado = False
+        _Cupom_Fechado = False
+        _Linha_Cupom = Nothing
+    End Sub
+
     ''' <summary>The coupon was totalled (no item may change any more).</summary>
     Public ReadOnly Property Cupom_Totalizado As Boolean
         Get

@@ -263,7 +263,7 @@ Public Class Movimento_Item
 
     ''' <summary>
     ''' Makes the product of the code (the product's or its complete grade code) the item's one,
-    ''' with its code and name; False when none has it.
+    ''' with its code, name and type (product or service); False when none has it.
     ''' </summary>
     Public Function Acha_Produto(Codigo As String) As Boolean
         If String.IsNullOrWhiteSpace(Codigo) Then Return False
@@ -273,6 +273,7 @@ Public Class Movimento_Item
             _Linha_Banco_Dados.Ordem_Prod_Serv = .Ordem
             _Linha_Banco_Dados.Codigo = .Codigo
             _Linha_Banco_Dados.Nome = .Nome
+            _Linha_Banco_Dados.Tipo = .Tipo
         End With
         Envia_Propriedade_Alterada("Linha_Banco_Dados")
         Return True
@@ -498,7 +499,8 @@ Public Class Movimento_Item
     ''' <summary>
     ''' Gives the item the taxes its product's tax class has for the operation and the state
     ''' (Verifica_Classe_Imposto, which refuses when there are none): the note's CFOP of products and
-    ''' of services, the ICMS situation and rate and the IPI situation.
+    ''' of services, the ICMS situation and rate and the IPI situation. A product's ICMS base is its total, and its value
+    ''' the base times the rate (the movement's freight and expenses join the bases as they are shared, Configurar_Impostos_Itens).
     ''' </summary>
     Public Sub Configura_Classe_Imposto(Estado As String, Operacao As Operacoes)
         Dim Classe = Verifica_Classe_Imposto(Estado, Operacao, False)
@@ -508,6 +510,10 @@ Public Class Movimento_Item
             .ICMS_CST_CSOSN = Classe.ICMS_CST_CSOSN
             .ICMS_Normal_Percentual = Classe.ICMS_Percentual_Norm
             .IPI_CST = Classe.IPI_CST
+            If .Tipo <> CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Servico)) Then
+                .ICMS_Normal_Base = .Preco_Total_Com_Desconto
+                .ICMS_Normal_Valor = Math.Round(.ICMS_Normal_Base * .ICMS_Normal_Percentual / 100D, 2, MidpointRounding.AwayFromZero)
+            End If
         End With
     End Sub
 #End Region
