@@ -120,7 +120,7 @@ Public MustInherit Class Classe_Movimento_Item
         End Get
     End Property
 
-    Protected Shared Function E_Servico(Item As Movimento_Item) As Boolean
+    Protected Friend Shared Function E_Servico(Item As Movimento_Item) As Boolean
         Return Item.Linha_Banco_Dados.Tipo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Servico))
     End Function
 #End Region
@@ -333,10 +333,7 @@ Public MustInherit Class Classe_Movimento_Item
             Dim Parte = If(i = Produtos.Count - 1, Resto,
                            If(Total = 0, 0D, Math.Round(A_Ratear * Item.Preco_Total_Com_Desconto / Total, 2, MidpointRounding.AwayFromZero)))
             Resto -= Parte
-            With Item.Linha_Banco_Dados
-                .ICMS_Normal_Base = Item.Preco_Total_Com_Desconto + Parte
-                .ICMS_Normal_Valor = Math.Round(.ICMS_Normal_Base * .ICMS_Normal_Percentual / 100D, 2, MidpointRounding.AwayFromZero)
-            End With
+            Item.Configura_ICMS_Normal(Item.Preco_Total_Com_Desconto + Parte)
         Next
     End Sub
 #End Region

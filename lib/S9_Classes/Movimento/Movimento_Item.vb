@@ -510,10 +510,15 @@ Public Class Movimento_Item
             .ICMS_CST_CSOSN = Classe.ICMS_CST_CSOSN
             .ICMS_Normal_Percentual = Classe.ICMS_Percentual_Norm
             .IPI_CST = Classe.IPI_CST
-            If .Tipo <> CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Servico)) Then
-                .ICMS_Normal_Base = .Preco_Total_Com_Desconto
-                .ICMS_Normal_Valor = Math.Round(.ICMS_Normal_Base * .ICMS_Normal_Percentual / 100D, 2, MidpointRounding.AwayFromZero)
-            End If
+            If Not Classe_Movimento_Item.E_Servico(Me) Then Configura_ICMS_Normal(.Preco_Total_Com_Desconto)
+        End With
+    End Sub
+
+    ''' <summary>Gives the item the ICMS base given and its ICMS value: the base times the item's ICMS rate.</summary>
+    Friend Sub Configura_ICMS_Normal(Base As Decimal)
+        With _Linha_Banco_Dados
+            .ICMS_Normal_Base = Base
+            .ICMS_Normal_Valor = Math.Round(Base * .ICMS_Normal_Percentual / 100D, 2, MidpointRounding.AwayFromZero)
         End With
     End Sub
 #End Region
