@@ -614,6 +614,7 @@ Partial Public MustInherit Class UC_Movimento_Prod_Serv_Cabecalho
         If Igual IsNot Nothing Then
             ' The same product at the same price adds to the item already entered.
             Igual.Quantidade += Item.Quantidade
+            Controlador_Movimento.Controlador_Itens.Configurar_Impostos_Itens()
             Controlador_Movimento.Calcula_Campos_Totalizadores(Nothing)
             Controlador_Movimento.Controlador_Itens.Nova_Linha()
             Await Concluir_Adicionar(False, Igual)

@@ -51,6 +51,7 @@ Public Class UC_Movimento_Troca_Simplificada_Alterar_Preco
                                                     ' Finds the entry controller whose non-deleted items
                                                     ' hold this item.
                                                     Dim Item_Entrada = _Tela_Pai.Controlador_Movimento.Controladores_Entrada.Where(Function(Controladores) Controladores.Controlador_Itens.Lista_Sem_Excluidos.Contains(Item_Atual)).FirstOrDefault()
+                                                    Item_Entrada.Controlador_Itens.Configurar_Impostos_Itens()
                                                     Item_Entrada.Calcula_Campos_Totalizadores(Nothing)
 
                                                     ' atualizando totais

@@ -82,6 +82,7 @@ Public Class UC_Movimento_Troca_Simplificada_Alterar_Quantidade
                                                              ' Only the entry controller whose non-deleted item
                                                              ' list holds this item gets its totals recalculated.
                                                              Dim Controlador = _Tela_Pai.Controlador_Movimento.Controladores_Entrada.FirstOrDefault(Function(x) x.Controlador_Itens.Lista_Sem_Excluidos.Contains(Item_Atual))
+                                                             Controlador.Controlador_Itens.Configurar_Impostos_Itens()
                                                              Controlador.Calcula_Campos_Totalizadores(Nothing)
                                                              ' Runs after that controller's totals, since the
                                                              ' exchange value is derived from them.

@@ -35,7 +35,8 @@ Public Class NFSe_Testes
 
     ''' <summary>
     ''' S1, a service, typed on a sale (1 x 150,00) counts in the sale's services and is saved with its type, so the RPS the
-    ''' server's services of the sale give is built with the sale's NFS-e data (14.01 at 5 %): 150,00, ISS 7,50.
+    ''' server's services of the sale give is built with the sale's NFS-e data (14.01 at 5 %): 150,00, ISS 7,50. Right after
+    ''' the save the sale's items are those written, as the screens check before opening the NFS-e data.
     ''' </summary>
     <Fact>
     Public Sub Servico_Digitado_Na_Venda_Vai_Ao_RPS()
@@ -47,6 +48,7 @@ Public Class NFSe_Testes
                 Dim Venda = NFe_Testes.Venda_A_C1()
                 NFe_Testes.Digitar(Venda, 2, Linhas, Quantidade:=1D, Preco_Unitario:=150D)
                 Venda.Gravar()
+                Assert.Equal(Venda.Controlador_Itens.Lista_Sem_Excluidos.Count, Venda.Controlador_Itens.Qtde_Original_Itens)
                 Assert.Equal({150D, 0D}, {Venda.Linha.Preco_Total_Serv_Sem_Desconto_Somado, Venda.Linha.Preco_Total_Prod_Sem_Desconto_Somado})
                 Linhas("Movimento") = {Venda.Linha}
                 Linhas("View_Movimento_Prod_Serv") = Venda.Controlador_Itens.Lista.Select(Function(I) I.Linha_Banco_Dados).Where(Function(I) I.Tipo = Servico).ToList()

@@ -350,6 +350,26 @@ Public Class NFe_Testes
     End Sub
 
     ''' <summary>
+    ''' P1 typed on a sale to C1, 2 x 10,00, with the sale's freight of 10,00: its quantity edited to 3 (Edita_Prod_Serv, as
+    ''' the item header ends an edit) gives the item its ICMS again, on its new total and its share of the freight: 40,00 and 7,20.
+    ''' </summary>
+    <Fact>
+    Public Sub Item_Editado_Tem_A_Base_E_O_Valor_Do_ICMS_Refeitos()
+        Dim Linhas = Cadastros_Venda()
+        Dim Item As Movimento_Item = Nothing
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Venda = Venda_A_C1()
+                Venda.Linha.Frete_Valor_Somado = 10D
+                Digitar(Venda, 0, Linhas, Quantidade:=2D, Preco_Unitario:=10D)
+                Item = Venda.Controlador_Itens.Lista.Single()
+                Item.Quantidade = 3D
+                Venda.Edita_Prod_Serv(Item)
+            End Sub, Linhas)
+        Assert.Equal({40D, 7.2D}, {Item.Linha_Banco_Dados.ICMS_Normal_Base, Item.Linha_Banco_Dados.ICMS_Normal_Valor})
+    End Sub
+
+    ''' <summary>
     ''' A sale to C2 (RJ, where P1's class has no operation: 001's own CFOP 5101), then on the same controller a new sale
     ''' with no customer: its P1 takes the class of the branch's state (SP: 5102, ICMS 00 at 18 %), not C2's.
     ''' </summary>
@@ -407,6 +427,30 @@ Public Class NFe_Testes
         Dim Vendido = Venda.Controlador_Itens.Lista(0).Linha_Banco_Dados
         Assert.Equal({11, 14}, {Vendido, Venda.Lista_Prod_Serv_Devolvidos(0).Linha_Banco_Dados}.Select(Function(I) I.Ordem_CFOP_Prod_NF))
         Assert.Equal(18D, Vendido.ICMS_Normal_Percentual)
+    End Sub
+
+    ''' <summary>
+    ''' The sale of P1 to C1, 2 x 10,00 (ICMS 00 at 18 %: base 20,00, value 3,60), given back in the sale's exchange under the
+    ''' return 003, for which P1's class has no row in SP: the returned item takes 003's CFOP and leaves the sale's ICMS behind,
+    ''' its base and value with its rate.
+    ''' </summary>
+    <Fact>
+    Public Sub Item_Trazido_Sem_Classe_Para_A_Operacao_Deixa_O_ICMS_Da_Origem()
+        Dim Linhas = Cadastros_Venda()
+        Dim Devolvido As View_Movimento_Prod_Serv = Nothing
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Venda = Venda_A_C1()
+                Digitar(Venda, 0, Linhas, Quantidade:=2D, Preco_Unitario:=10D)
+                Venda.Gravar()
+                Linhas("Operacoes") = {New Operacoes With {.Ordem = 3, .Nome = "Devolução de venda", .Entrada_Saida = "E", .Ordem_CFOP_Prod_NF = 14}}
+                Linhas("View_Classe_Imposto_Operacao") = New View_Classe_Imposto_Operacao() {}
+                Venda.Configuracoes_Movimento.OPERACAO_ENTRADA_TROCA_SIMPLIFICADA = 3
+                Assert.Equal("", Venda.Adicionar_Prod_Serv_Troca_Simplificada(Venda.Controlador_Itens.Lista.Cast(Of Movimento_Item_Saida)()))
+                Devolvido = Venda.Lista_Prod_Serv_Devolvidos.Single().Linha_Banco_Dados
+            End Sub, Linhas)
+        Assert.Equal(14, Devolvido.Ordem_CFOP_Prod_NF)
+        Assert.Equal({0D, 0D, 0D}, {Devolvido.ICMS_Normal_Percentual, Devolvido.ICMS_Normal_Base, Devolvido.ICMS_Normal_Valor})
     End Sub
 
     <Fact>

@@ -51,6 +51,23 @@ Public Class Movimento_Entrada_Importacao_XML_Testes
         Assert.Equal("49", Item.Linha_Banco_Dados.PIS_COFINS_CST)
     End Sub
 
+    ''' <summary>
+    ''' The settings offer taking the ICMS from the XML (an option other than not importing it); with it, an item of ICMS00
+    ''' (base 100,00 at 18 %: 18,00), 5 x 20,00, carries the XML's CST, base, rate and value.
+    ''' </summary>
+    <Fact>
+    Public Sub Item_Importado_Com_O_ICMS_Do_XML_Toma_Base_Aliquota_E_Valor()
+        Dim Nao_Importar = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Movimento.Importar_XML_ICMS.Nao_Importar_Impostos_ICMS_do_XML)
+        Assert.Contains(JaltaRio_Funcoes.Ex_Enumeradores.Listar(Of S9_Ambiente.Enumerador.Movimento.Importar_XML_ICMS)(Nothing), Function(O) Not O.Codigo.Equals(Nao_Importar))
+        Dim Det = nfeProc.Ler(New StringReader(Nota.Replace("<ICMSSN102><orig>0</orig><CSOSN>102</CSOSN></ICMSSN102>",
+                                                             "<ICMS00><orig>0</orig><CST>00</CST><vBC>100.00</vBC><pICMS>18.00</pICMS><vICMS>18.00</vICMS></ICMS00>"))).NFe.infNFe.det(0)
+        Dim Item As New Movimento_Item_Importacao_XML With {.Quantidade = 5}
+        Classe_Importacao_XML.Preencher_Item(Item, Det, 5, True)
+        With Item.Linha_Banco_Dados
+            Assert.Equal({"00", "100", "18", "18"}, {.ICMS_CST_CSOSN, .ICMS_Normal_Base.ToString("0"), .ICMS_Normal_Percentual.ToString("0"), .ICMS_Normal_Valor.ToString("0")})
+        End With
+    End Sub
+
     <Fact>
     Public Sub Regras_De_CFOP_Casas_E_Regime_Do_ICMS()
         Assert.Equal("1102", Classe_Importacao_XML.CFOP_Entrada("5102"))

@@ -73,13 +73,13 @@ Public Class Venda_Documentos_Impressoes_Testes
 
     ''' <summary>
     ''' Two coupon sales in a row on one coupon screen's controller: each, saved once its coupon is closed (Fechar_Cupom_Fiscal),
-    ''' then followed by a new sale, opens its own coupon with its first item and closes it in the printer; the new sale's
-    ''' coupon has no number yet.
+    ''' then followed by a new sale, opens its own coupon with its first item and closes it in the printer, and is written with
+    ''' its coupon's row (model 2D, the printer's COO 7); the new sale's coupon has no number yet.
     ''' </summary>
     <Fact>
     Public Sub Cada_Venda_Da_Tela_De_Cupom_Abre_E_Fecha_O_Seu_Cupom()
         Dim Impressora As New Impressora_Gravando With {.Resposta_Fechamento = True}
-        Na_Tela_De_Cupom(Impressora,
+        Dim Servidor = Na_Tela_De_Cupom(Impressora,
             Sub(Venda, Linhas)
                 For Each Vez In {1, 2}
                     NFe_Testes.Digitar(Venda, 0, Linhas)
@@ -91,19 +91,20 @@ Public Class Venda_Documentos_Impressoes_Testes
             End Sub)
         Dim Cupom = {"Abre", "Item P1 1 0 00 18", "Totaliza 0", "Fecha "}
         Assert.Equal(Cupom.Concat(Cupom), Impressora.Comandos)
+        Assert.Equal({"7", "7"}, Servidor.Valores.Where(Function(V) V.ContainsKey("Modelo") AndAlso "2D".Equals(V("Modelo"))).Select(Function(V) V("Numero")))
     End Sub
 
     ''' <summary>
     ''' Runs a sale of operation 001 on the coupon screen's controller (the branch in SP, the printer given installed and the
-    ''' fiscal parameters set) with the rows the server holds for a sale (NFe_Testes.Cadastros_Venda).
+    ''' fiscal parameters set) with the rows the server holds for a sale (NFe_Testes.Cadastros_Venda); gives the server.
     ''' </summary>
-    Private Shared Sub Na_Tela_De_Cupom(Impressora As Impressora_Gravando, Acao As Action(Of Classe_Movimento_Saida_Tela_Saida_Fiscal, Dictionary(Of String, IEnumerable)))
+    Private Shared Function Na_Tela_De_Cupom(Impressora As Impressora_Gravando, Acao As Action(Of Classe_Movimento_Saida_Tela_Saida_Fiscal, Dictionary(Of String, IEnumerable))) As Sem_Servidor
         Dim Geral = S9_Ambiente.Ambiente.Fiscal.Geral.Instancia
         Impressora_Fiscal.Instancia = Impressora
         S9_Ambiente.Ambiente.Fiscal.Geral.Instancia = New S9_Ambiente.Ambiente.Fiscal.Geral With {.Ordem_Parametros_Fiscal = 1}
         Dim Linhas = NFe_Testes.Cadastros_Venda()
         Try
-            Consultas_Traduzidas_Testes.Servidor(
+            Return Consultas_Traduzidas_Testes.Servidor(
                 Sub()
                     S9_Ambiente.Ambiente.Filial_Atual.Instancia = New Filiais With {.Ordem = 3, .UF = "SP"}
                     Dim Venda As New Classe_Movimento_Saida_Tela_Saida_Fiscal
@@ -115,7 +116,7 @@ Public Class Venda_Documentos_Impressoes_Testes
             Impressora_Fiscal.Instancia = Nothing
             S9_Ambiente.Ambiente.Fiscal.Geral.Instancia = Geral
         End Try
-    End Sub
+    End Function
 
     ''' <summary>A fiscal printer that writes down the coupon's commands and closes it as told.</summary>
     Private Class Impressora_Gravando

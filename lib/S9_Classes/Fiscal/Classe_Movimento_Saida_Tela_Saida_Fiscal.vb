@@ -55,6 +55,12 @@ Public Class Classe_Movimento_Saida_Tela_Saida_Fiscal
         End Get
     End Property
 
+    ''' <summary>With the sale, the row of its closed coupon (number and date) is written.</summary>
+    Protected Overrides Sub Gravar_Documentos_Fiscais()
+        MyBase.Gravar_Documentos_Fiscais()
+        If _Linha_Cupom IsNot Nothing AndAlso Not String.IsNullOrEmpty(_Linha_Cupom.Numero) Then Controlador_Documentos_Fiscais.Gravar_Documento(_Linha_Cupom, Linha.Ordem)
+    End Sub
+
     ''' <summary>The fiscal document row of the sale's coupon.</summary>
     Public ReadOnly Property Linha_Cupom As Movimento_Documentos_Fiscais
         Get
@@ -162,6 +168,7 @@ Public Class Classe_Movimento_Saida_Tela_Saida_Fiscal
         If Not Continuar Then Return False
         Impressora_Fiscal.Instancia.Cancela_Cupom()
         Linha_Cupom.Documento_Cancelado = True
+        If Linha_Cupom.Ordem <> 0 Then Controlador_Documentos_Fiscais.Gravar_Documento(Linha_Cupom, Linha_Cupom.Ordem_Movimento)
         _Cupom_Totalizado = False
         _Cupom_Fechado = False
         Envia_Propriedade_Alterada("Cupom_Totalizado")

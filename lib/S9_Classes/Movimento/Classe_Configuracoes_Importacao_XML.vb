@@ -15,7 +15,8 @@ Public Class Classe_Configuracoes_Importacao_XML
 
     ''' <summary>
     ''' How the ICMS of the XML's items is taken (code of Enumerador.Movimento.Importar_XML_ICMS);
-    ''' Nao_Importar_Impostos_ICMS_do_XML leaves the items' ICMS to the products' tax classes.
+    ''' Nao_Importar_Impostos_ICMS_do_XML leaves the items' ICMS to the products' tax classes; Importar_Impostos_ICMS_do_XML
+    ''' gives them the XML's CST, base, rate and value.
     ''' </summary>
     Public Property CONSIDERAR_ICMS As Object
         Get

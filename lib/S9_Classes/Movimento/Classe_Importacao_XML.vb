@@ -347,6 +347,9 @@ Public Class Classe_Importacao_XML
             If Importar_ICMS AndAlso Det.imposto.ICMS IsNot Nothing AndAlso Det.imposto.ICMS.Grupo IsNot Nothing Then
                 Dim G = Det.imposto.ICMS.Grupo
                 .ICMS_CST_CSOSN = If(String.IsNullOrEmpty(G.CSOSN), G.CST, G.CSOSN)
+                .ICMS_Normal_Base = G.vBC
+                .ICMS_Normal_Percentual = G.pICMS
+                .ICMS_Normal_Valor = G.vICMS
             End If
             If Det.imposto.IPI IsNot Nothing AndAlso Det.imposto.IPI.IPITrib IsNot Nothing Then .IPI_CST = Det.imposto.IPI.IPITrib.CST
             If Det.imposto.PIS IsNot Nothing Then

@@ -772,7 +772,7 @@ Public MustInherit Class Classe_Movimento
             ' The search row is written with the movement and its items.
             Preencher_Pesquisa()
             MyBase.Gravar_Linha()
-            If _Controlador_Documentos_Fiscais IsNot Nothing Then _Controlador_Documentos_Fiscais.Gravar_Nota_Consumidor(Linha.Ordem)
+            Gravar_Documentos_Fiscais()
             If _Controlador_DAV IsNot Nothing Then _Controlador_DAV.Gravar(Linha.Ordem)
             Movimento_Alterado = False
             Guardar_Linha_Original()
@@ -781,6 +781,11 @@ Public MustInherit Class Classe_Movimento
             Exit Sub
         End Try
         RaiseEvent Gravacao_Concluida(Nothing)
+    End Sub
+
+    ''' <summary>Writes, with the movement, the fiscal documents its screen filled: the consumer sale note.</summary>
+    Protected Overridable Sub Gravar_Documentos_Fiscais()
+        If _Controlador_Documentos_Fiscais IsNot Nothing Then _Controlador_Documentos_Fiscais.Gravar_Nota_Consumidor(Linha.Ordem)
     End Sub
 
     ''' <summary>
@@ -920,13 +925,14 @@ Public MustInherit Class Classe_Movimento
 
     ''' <summary>
     ''' Ends the editing of an item already in the list (Controlador_Itens.Linha), checked first when
-    ''' Validar; the totals are worked out again.
+    ''' Validar; the products' ICMS bases and values (Configurar_Impostos_Itens) and the totals are worked out again.
     ''' </summary>
     Public Sub Edita_Prod_Serv(Validar As Boolean)
         Verifica_Movimento_Nao_Efetivado()
         If Validar Then Controlador_Itens.Validar_Item(Controlador_Itens.Linha, True)
         Controlador_Itens.Linha.Editando = False
         Movimento_Alterado = True
+        Controlador_Itens.Configurar_Impostos_Itens()
         Calcula_Campos_Totalizadores(Nothing)
     End Sub
 
@@ -1266,7 +1272,8 @@ Public MustInherit Class Classe_Movimento
 
     ''' <summary>The fields of an item its operation and addressee give it (Configura_CFOP_Item): its CFOP and taxes.</summary>
     Private Shared ReadOnly Campos_CFOP_Impostos As String() = {"Ordem_CFOP_Prod_NF", "Ordem_CFOP_Serv_NF", "Codigo_CFOP_Prod_NF", "Codigo_CFOP_Serv_NF", "Nome_CFOP_Prod_NF",
-                                                                 "Nome_CFOP_Serv_NF", "CFOP_NF", "ICMS_CST_CSOSN", "ICMS_Normal_Percentual", "IPI_CST"}
+                                                                 "Nome_CFOP_Serv_NF", "CFOP_NF", "ICMS_CST_CSOSN", "ICMS_Normal_Percentual", "ICMS_Normal_Base",
+                                                                 "ICMS_Normal_Valor", "IPI_CST"}
 
     ''' <summary>
     ''' Among the movements of the keys given, those of this movement's operation (by their search rows); Nothing when this

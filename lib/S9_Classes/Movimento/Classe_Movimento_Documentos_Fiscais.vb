@@ -44,13 +44,18 @@ Public Class Classe_Movimento_Documentos_Fiscais
     ''' <summary>Writes the consumer sale note, once it has a number, tied to the movement.</summary>
     Public Sub Gravar_Nota_Consumidor(Ordem_Movimento As Integer)
         If Nota_Consumidor Is Nothing OrElse String.IsNullOrWhiteSpace(Nota_Consumidor.Numero) Then Exit Sub
-        Nota_Consumidor.Ordem_Movimento = Ordem_Movimento
+        Gravar_Documento(Nota_Consumidor, Ordem_Movimento)
+    End Sub
+
+    ''' <summary>Writes a document of the movement (a new one, or the changes of one written), tied to the movement.</summary>
+    Public Sub Gravar_Documento(Documento As Movimento_Documentos_Fiscais, Ordem_Movimento As Integer)
+        Documento.Ordem_Movimento = Ordem_Movimento
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
-            If Nota_Consumidor.Ordem = 0 Then
-                Contexto.Set(Of Movimento_Documentos_Fiscais)().Add(Nota_Consumidor)
+            If Documento.Ordem = 0 Then
+                Contexto.Set(Of Movimento_Documentos_Fiscais)().Add(Documento)
             Else
-                Contexto.Set(Of Movimento_Documentos_Fiscais)().Attach(Nota_Consumidor)
-                Contexto.Entry(Nota_Consumidor).State = Entity.EntityState.Modified
+                Contexto.Set(Of Movimento_Documentos_Fiscais)().Attach(Documento)
+                Contexto.Entry(Documento).State = Entity.EntityState.Modified
             End If
             Contexto.SaveChanges()
         End Using

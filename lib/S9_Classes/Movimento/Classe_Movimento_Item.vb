@@ -113,7 +113,7 @@ Public MustInherit Class Classe_Movimento_Item
         End Get
     End Property
 
-    ''' <summary>The number of items the movement had when it was read.</summary>
+    ''' <summary>The number of items the movement had when it was read or written.</summary>
     Public ReadOnly Property Qtde_Original_Itens As Integer
         Get
             Return _Qtde_Original_Itens
@@ -379,7 +379,8 @@ Public MustInherit Class Classe_Movimento_Item
 
     ''' <summary>
     ''' Puts the items' changes in the movement's row context: new items are added with the movement's
-    ''' key, items marked as deleted are removed. The movement controller saves the context.
+    ''' key, items marked as deleted are removed; the items left are those the movement has as written. The movement
+    ''' controller saves the context.
     ''' </summary>
     Friend Sub Preparar_Gravacao(Contexto As S9DbContext, Ordem_Movimento As Integer)
         Dim Conjunto = Contexto.Set(Of View_Movimento_Prod_Serv)()
@@ -400,6 +401,7 @@ Public MustInherit Class Classe_Movimento_Item
                 End If
             End If
         Next
+        _Qtde_Original_Itens = _Lista.Count
     End Sub
 
     ''' <summary>
