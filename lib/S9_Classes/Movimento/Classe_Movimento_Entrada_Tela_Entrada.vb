@@ -171,16 +171,7 @@ Public Class Classe_Movimento_Entrada_Tela_Entrada
             If Not String.IsNullOrEmpty(Msg) Then Throw New Campo_Incorreto("Data de Emissão", Msg)
             Verificar_Numero_Nota_Ja_Utilizado(Nota.Numero)
         End If
-        Nota.Ordem_Movimento = Linha.Ordem
-        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
-            If Nota.Ordem = 0 Then
-                Contexto.Set(Of Movimento_Documentos_Fiscais)().Add(Nota)
-            Else
-                Contexto.Set(Of Movimento_Documentos_Fiscais)().Attach(Nota)
-                Contexto.Entry(Nota).State = Data.Entity.EntityState.Modified
-            End If
-            Contexto.SaveChanges()
-        End Using
+        Controlador_Documentos_Fiscais.Gravar_Documento(Nota, Linha.Ordem)
     End Sub
 
     ''' <summary>Whether the access key has its 44 digits.</summary>
