@@ -12,6 +12,8 @@ Partial Public Class Tela_Movimento_Despesas_Acessorias
 
         _Retorno_Foco = Retorno_Foco
         _Tela_Pai = Tela_Pai
+        ' The box edits the movement of the screen that opened it (Linha.Despesa_Acessoria).
+        DataContext = Tela_Pai.Controlador_Movimento
 
     End Sub
 
@@ -26,7 +28,7 @@ Partial Public Class Tela_Movimento_Despesas_Acessorias
     ''' </summary>
     Private Async Sub Confirmar_Despesa()
 
-        ' The amount reaches Linha.Despesas_Acessorias through the XAML binding on each keystroke,
+        ' The amount reaches Linha.Despesa_Acessoria through the XAML binding on each keystroke,
         ' so taxes are recalculated from the value already on the line.
         ConfigureItemTaxes()
         Call S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(Me, 300, 0, True, AddressOf RestoreFocus, False, Nothing)
@@ -94,6 +96,7 @@ Partial Public Class Tela_Movimento_Despesas_Acessorias
 
     Private Sub ConfigureItemTaxes()
         _Tela_Pai.Controlador_Movimento.Controlador_Itens.Configurar_Impostos_Itens()
+        _Tela_Pai.Controlador_Movimento.Carregar_Totais_Tela_Movimento()
     End Sub
 
     Private Sub RestoreFocus()

@@ -330,6 +330,11 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado_Fiscal
         Return Cancela_Cupom_Fiscal_Se_Aberto()
     End Function
 
+    ''' <summary>A coupon left open on the printer is cancelled through the controller (its question and permission); False when refused.</summary>
+    Protected Overrides Function Cancela_Cupom_Fiscal_Se_Aberto() As Boolean
+        Return Not Impressora_Fiscal.Instancia.Cupom_Aberto OrElse Controlador_Movimento.Cancela_Cupom_Fiscal()
+    End Function
+
     Private Sub Antes_Fechar(sender As Object, e As JaltaRioControls.ControleTelaEventArgs)
         ' The close is vetoed whenever Pode_Fechar returns False, so an open receipt that could
         ' not be cancelled keeps the screen up.

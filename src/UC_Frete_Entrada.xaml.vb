@@ -368,17 +368,15 @@ Public Class FreteEntradaControl
 
     End Sub
     ''' <summary>
-    ''' Spreads the freight informed over the purchase's products in proportion to their totals (each item's
-    ''' Frete_Valor). Returns why it cannot (a negative value, or no product to carry it); empty when done.
+    ''' Takes the freight informed as the purchase's freight, which Configurar_Impostos_Itens then spreads over its products
+    ''' in proportion to their totals (each item's Frete_Valor). Returns why it cannot (a negative value, or no product
+    ''' to carry it); empty when done.
     ''' </summary>
     Private Function Validar_Frete_Tela(Valor As Decimal) As Task(Of String)
         If Valor < 0 Then Return Task.FromResult("O valor do frete não pode ser negativo.")
         Dim Itens = _Controlador_Movimento.Controlador_Itens.Lista_Produtos_Sem_Excluidos
         If Itens.Count = 0 AndAlso Valor > 0 Then Return Task.FromResult("Informe os produtos da entrada antes do frete.")
-        Dim Partes = Classe_Movimento_Descontos_Sobre_Itens.Ratear(Itens.Select(Function(I) I.Preco_Total_Com_Desconto).ToList(), Valor)
-        For i = 0 To Itens.Count - 1
-            Itens(i).Linha_Banco_Dados.Frete_Valor = Partes(i)
-        Next
+        _Controlador_Movimento.Linha.Frete_Valor_Somado = Valor
         Return Task.FromResult("")
     End Function
 

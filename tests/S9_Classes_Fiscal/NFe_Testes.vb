@@ -351,7 +351,8 @@ Public Class NFe_Testes
 
     ''' <summary>
     ''' P1 typed on a sale to C1, 2 x 10,00, with the sale's freight of 10,00: its quantity edited to 3 (Edita_Prod_Serv, as
-    ''' the item header ends an edit) gives the item its ICMS again, on its new total and its share of the freight: 40,00 and 7,20.
+    ''' the item header ends an edit) gives the item its ICMS again, on its new total and its share of the freight: 40,00 and 7,20;
+    ''' the item carries that freight (the note's vFrete).
     ''' </summary>
     <Fact>
     Public Sub Item_Editado_Tem_A_Base_E_O_Valor_Do_ICMS_Refeitos()
@@ -366,7 +367,7 @@ Public Class NFe_Testes
                 Item.Quantidade = 3D
                 Venda.Edita_Prod_Serv(Item)
             End Sub, Linhas)
-        Assert.Equal({40D, 7.2D}, {Item.Linha_Banco_Dados.ICMS_Normal_Base, Item.Linha_Banco_Dados.ICMS_Normal_Valor})
+        Assert.Equal({40D, 7.2D, 10D}, {Item.Linha_Banco_Dados.ICMS_Normal_Base, Item.Linha_Banco_Dados.ICMS_Normal_Valor, Item.Linha_Banco_Dados.Frete_Valor})
     End Sub
 
     ''' <summary>

@@ -12,6 +12,36 @@ Public Class Hub_Entrada_Nota_Terceiro_Testes
         Assert.Equal("", Classe_Movimento_Entrada_Tela_Entrada.Data_Emissao_Contra_Chave("123", New Date(2024, 4, 1)))
     End Sub
 
+    ''' <summary>
+    ''' Two purchases in a row on one controller, each saved as F2 does: the first, with the supplier's note 00401 typed (as the
+    ''' XML import fills it), is written with it (a row of kind T); the second, its note given a series but no number, writes
+    ''' none. Each new purchase starts with an empty note.
+    ''' </summary>
+    <Fact>
+    Public Sub Nota_Do_Fornecedor_Vai_Com_A_Entrada_E_Nao_Passa_A_Seguinte()
+        Dim Notas_Novas As New List(Of String)
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Compra As New Classe_Movimento_Entrada_Tela_Entrada
+                For Each Numero In {"00401", Nothing}
+                    Compra.Nova_Linha()
+                    Notas_Novas.Add(Compra.Nota_Terceiro.Numero & Compra.Nota_Terceiro.Serie)
+                    Compra.Nota_Terceiro.Numero = Numero
+                    Compra.Nota_Terceiro.Serie = "1"
+                    Dim Item = Compra.Controlador_Itens.Instanciar_Linha()
+                    Item.Linha_Banco_Dados.Ordem_Prod_Serv = 5
+                    Item.Quantidade = 1D
+                    Compra.Controlador_Itens.Lista_Adiciona_Linha(Item)
+                    Compra.Gravar()
+                Next
+                Compra.Nova_Linha()
+                Notas_Novas.Add(Compra.Nota_Terceiro.Numero & Compra.Nota_Terceiro.Serie)
+            End Sub)
+        Assert.Equal({"", "", ""}, Notas_Novas)
+        Dim Notas = Enumerable.Range(0, Servidor.Comandos.Count).Where(Function(I) Servidor.Comandos(I).StartsWith("INSERT [dbo].[Movimento_Documentos_Fiscais]")).Select(Function(I) Servidor.Valores(I)).ToList()
+        Assert.Equal({"00401", "T", CStr(Servidor.Inserida("Movimento")("Ordem"))}, {Notas.Single()("Numero"), Notas.Single()("Tipo_Documento"), Notas.Single()("Ordem_Movimento")}.Select(Function(V) CStr(V)))
+    End Sub
+
     <Fact>
     Public Sub Produto_De_Outro_Fornecedor_So_Quando_O_Cadastro_Nomeia_Fornecedores()
         Assert.False(Classe_Movimento_Item_Entrada_Tela_Entrada.Fornecedor_Diferente(New List(Of Integer), 5))

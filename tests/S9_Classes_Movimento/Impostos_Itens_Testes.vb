@@ -27,6 +27,7 @@ Public Class Impostos_Itens_Testes
         Assert.Equal(206.67D, Lista(1).Linha_Banco_Dados.ICMS_Normal_Base)
         Assert.Equal(0D, Lista(2).Linha_Banco_Dados.ICMS_Normal_Base)
         Assert.Equal(18.6D, Lista(0).Linha_Banco_Dados.ICMS_Normal_Valor)
+        Assert.Equal({2.33D, 1D, 4.67D, 2D}, {Lista(0).Linha_Banco_Dados.Frete_Valor, Lista(0).Linha_Banco_Dados.Despesa_Acessoria, Lista(1).Linha_Banco_Dados.Frete_Valor, Lista(1).Linha_Banco_Dados.Despesa_Acessoria})
     End Sub
 
 End Class

@@ -94,6 +94,18 @@ Public Class Venda_Documentos_Impressoes_Testes
         Assert.Equal({"7", "7"}, Servidor.Valores.Where(Function(V) V.ContainsKey("Modelo") AndAlso "2D".Equals(V("Modelo"))).Select(Function(V) V("Numero")))
     End Sub
 
+    ''' <summary>A written sale whose coupon (model 2D) was cancelled has no coupon to stop its NF-e; one whose coupon stands has.</summary>
+    <Fact>
+    Public Sub Cupom_Cancelado_Nao_Impede_A_NFe_Da_Venda()
+        For Each Cancelado In {True, False}
+            Dim Tem_Cupom As Boolean
+            Dim Cupom As New Movimento_Documentos_Fiscais With {.Ordem = 1, .Ordem_Movimento = 9, .Modelo = Classe_Movimento_Documentos_Fiscais.Modelo_Cupom_Fiscal, .Documento_Cancelado = Cancelado}
+            Consultas_Traduzidas_Testes.Servidor(Sub() Tem_Cupom = New Classe_Movimento_Saida_Tela_Saida With {.Linha = New Movimento With {.Ordem = 9}}.Linha_Tem_Cupom,
+                                                 New Dictionary(Of String, IEnumerable) From {{"Movimento_Documentos_Fiscais", {Cupom}}})
+            Assert.Equal(Not Cancelado, Tem_Cupom)
+        Next
+    End Sub
+
     ''' <summary>
     ''' Runs a sale of operation 001 on the coupon screen's controller (the branch in SP, the printer given installed and the
     ''' fiscal parameters set) with the rows the server holds for a sale (NFe_Testes.Cadastros_Venda); gives the server.

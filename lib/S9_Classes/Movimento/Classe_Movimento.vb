@@ -1297,12 +1297,13 @@ Public MustInherit Class Classe_Movimento
 #End Region
 
 #Region "Documentos fiscais"
-    ''' <summary>Whether a fiscal coupon (ECF) was printed for the written movement.</summary>
+    ''' <summary>Whether a fiscal coupon (ECF) was printed for the written movement and not cancelled.</summary>
     Public ReadOnly Property Linha_Tem_Cupom As Boolean
         Get
             If Linha Is Nothing OrElse Linha.Ordem = 0 Then Return False
             Controlador_Documentos_Fiscais.Pesquisar(Linha.Ordem)
-            Return Controlador_Documentos_Fiscais.Tem_Documento(Classe_Movimento_Documentos_Fiscais.Modelo_Cupom_Fiscal)
+            Dim Cupom = Controlador_Documentos_Fiscais.Resumo_Documento(Classe_Movimento_Documentos_Fiscais.Modelo_Cupom_Fiscal)
+            Return Cupom IsNot Nothing AndAlso Not Cupom.Documento_Cancelado
         End Get
     End Property
 #End Region

@@ -138,6 +138,24 @@ Public Class Classe_Movimento_Entrada_Tela_Entrada
 
     Private _Nota_Terceiro As Movimento_Documentos_Fiscais
 
+    ''' <summary>The entry; a new or another entry reads its own supplier's note (Nota_Terceiro).</summary>
+    Public Overrides Property Linha As Movimento
+        Get
+            Return MyBase.Linha
+        End Get
+        Set(value As Movimento)
+            MyBase.Linha = value
+            _Nota_Terceiro = Nothing
+            Envia_Propriedade_Alterada("Nota_Terceiro")
+        End Set
+    End Property
+
+    ''' <summary>Writes, with the entry, the supplier's note typed or imported for it when it has a number.</summary>
+    Protected Overrides Sub Gravar_Documentos_Fiscais()
+        MyBase.Gravar_Documentos_Fiscais()
+        If _Nota_Terceiro IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(_Nota_Terceiro.Numero) Then Gravar_Dados_Nota_Terceiro(False)
+    End Sub
+
     ''' <summary>
     ''' The supplier's note of the entry: number, series, model, access key and issue date (read with the entry); a note
     ''' typed before the entry was first written stays with it.

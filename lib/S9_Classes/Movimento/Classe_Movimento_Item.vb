@@ -318,22 +318,21 @@ Public MustInherit Class Classe_Movimento_Item
     End Sub
 
     ''' <summary>
-    ''' Sets the products' ICMS once the movement's freight or accessory expenses changed: both are
-    ''' shared among the products in proportion to their totals (the last one takes the rounding rest)
-    ''' and join each product's ICMS base; the ICMS value is the base times the item's ICMS percentage.
+    ''' Sets the products' ICMS once the movement's freight or accessory expenses changed: each is
+    ''' shared among the products in proportion to their totals (Ratear), becomes the product's own
+    ''' freight and expenses (the note's vFrete and vOutro) and joins its ICMS base; the ICMS value is
+    ''' the base times the item's ICMS percentage.
     ''' </summary>
     Public Sub Configurar_Impostos_Itens()
         Dim Produtos = Lista_Produtos_Sem_Excluidos
         Dim Movimento = If(Controlador_Movimento Is Nothing, Nothing, Controlador_Movimento.Linha)
-        Dim A_Ratear = If(Movimento Is Nothing, 0D, Movimento.Frete_Valor_Somado + Movimento.Despesa_Acessoria)
-        Dim Total = Produtos.Sum(Function(I) I.Preco_Total_Com_Desconto)
-        Dim Resto = A_Ratear
+        Dim Totais = Produtos.Select(Function(I) I.Preco_Total_Com_Desconto).ToList()
+        Dim Fretes = Classe_Movimento_Descontos_Sobre_Itens.Ratear(Totais, If(Movimento Is Nothing, 0D, Movimento.Frete_Valor_Somado))
+        Dim Despesas = Classe_Movimento_Descontos_Sobre_Itens.Ratear(Totais, If(Movimento Is Nothing, 0D, Movimento.Despesa_Acessoria))
         For i = 0 To Produtos.Count - 1
-            Dim Item = Produtos(i)
-            Dim Parte = If(i = Produtos.Count - 1, Resto,
-                           If(Total = 0, 0D, Math.Round(A_Ratear * Item.Preco_Total_Com_Desconto / Total, 2, MidpointRounding.AwayFromZero)))
-            Resto -= Parte
-            Item.Configura_ICMS_Normal(Item.Preco_Total_Com_Desconto + Parte)
+            Produtos(i).Linha_Banco_Dados.Frete_Valor = Fretes(i)
+            Produtos(i).Linha_Banco_Dados.Despesa_Acessoria = Despesas(i)
+            Produtos(i).Configura_ICMS_Normal(Totais(i) + Fretes(i) + Despesas(i))
         Next
     End Sub
 #End Region

@@ -117,20 +117,10 @@ Partial Public Class Classe_Movimento_Saida_Tela_Saida
 
     ''' <summary>
     ''' Replicates a datum of the note over its items. FRETE_MODAL: the sale's freight is shared among its products in
-    ''' proportion to their totals (the last one takes the rounding rest), their ICMS following it.
+    ''' proportion to their totals, their ICMS following it (Configurar_Impostos_Itens).
     ''' </summary>
     Public Sub Replica_Dado_NOTA_ITEM(Dado As Utilitario_Controlador_DT.Enum_Combo_Replica_DADOS_NOTA_ITEM)
         If Dado <> Utilitario_Controlador_DT.Enum_Combo_Replica_DADOS_NOTA_ITEM.FRETE_MODAL OrElse Linha Is Nothing Then Exit Sub
-        Dim Produtos = Controlador_Itens.Lista_Produtos_Sem_Excluidos
-        Dim Frete = Linha.Frete_Valor_Somado
-        Dim Total = Produtos.Sum(Function(I) I.Preco_Total_Com_Desconto)
-        Dim Resto = Frete
-        For i = 0 To Produtos.Count - 1
-            Dim Parte = If(i = Produtos.Count - 1, Resto,
-                           If(Total = 0, 0D, Math.Round(Frete * Produtos(i).Preco_Total_Com_Desconto / Total, 2, MidpointRounding.AwayFromZero)))
-            Resto -= Parte
-            Produtos(i).Linha_Banco_Dados.Frete_Valor = Parte
-        Next
         Controlador_Itens.Configurar_Impostos_Itens()
     End Sub
 
