@@ -158,12 +158,12 @@ Public Class Classe_Movimento_Entrada_Tela_Entrada
 
     ''' <summary>
     ''' The supplier's note of the entry: number, series, model, access key and issue date (read with the entry); a note
-    ''' typed before the entry was first written stays with it.
+    ''' typed before the entry was first written stays with it (another entry, or a new one, drops it: Linha).
     ''' </summary>
     Public ReadOnly Property Nota_Terceiro As Movimento_Documentos_Fiscais
         Get
             Dim Ordem_Movimento = If(Linha Is Nothing, 0, Linha.Ordem)
-            If _Nota_Terceiro Is Nothing OrElse (_Nota_Terceiro.Ordem_Movimento <> Ordem_Movimento AndAlso (_Nota_Terceiro.Ordem <> 0 OrElse _Nota_Terceiro.Ordem_Movimento <> 0)) Then
+            If _Nota_Terceiro Is Nothing Then
                 Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
                     _Nota_Terceiro = If(Contexto.Set(Of Movimento_Documentos_Fiscais)().AsNoTracking().FirstOrDefault(Function(D) D.Ordem_Movimento = Ordem_Movimento AndAlso D.Tipo_Documento = Tipo_Documento_Terceiro AndAlso Ordem_Movimento <> 0),
                                         New Movimento_Documentos_Fiscais With {.Ordem_Movimento = Ordem_Movimento, .Tipo_Documento = Tipo_Documento_Terceiro})
