@@ -39,12 +39,12 @@ Public Class Movimento_Entrada_Importacao_XML_Testes
 
     <Fact>
     Public Sub Item_Importado_Toma_Preco_Desconto_CFOP_E_Impostos_Da_Nota()
-        Dim Det = nfeProc.Ler(New StringReader(Nota)).NFe.infNFe.det(0)
+        Dim Det = nfeProc.Ler(New StringReader(Nota.Replace("<vDesc>6.00</vDesc>", "<vFrete>4.00</vFrete><vDesc>6.00</vDesc><vOutro>2.00</vOutro>"))).NFe.infNFe.det(0)
         Dim Item As New Movimento_Item_Importacao_XML
         Item.Quantidade = 12
         Classe_Importacao_XML.Preencher_Item(Item, Det, 24, True)
         Assert.Equal(2.5D, Item.Preco_Unitario)
-        Assert.Equal(3D, Item.Linha_Banco_Dados.Desconto_Valor)
+        Assert.Equal({3D, 2D, 1D}, {Item.Linha_Banco_Dados.Desconto_Valor, Item.Linha_Banco_Dados.Frete_Valor, Item.Linha_Banco_Dados.Despesa_Acessoria})
         Assert.Equal(27D, Item.Preco_Total_Com_Desconto)
         Assert.Equal("1102", Item.Linha_Banco_Dados.CFOP_NF)
         Assert.Equal("102", Item.Linha_Banco_Dados.ICMS_CST_CSOSN)

@@ -403,4 +403,70 @@ Public Class Movimento_Saida_Testes
         Assert.Contains("2", Gravada.Values.OfType(Of String)())
     End Sub
 
+    ''' <summary>
+    ''' The delivery panel's freight (10,00) confirmed on a sale of 20,00 goes at once to its product and to the sale's total; a
+    ''' product of 25,00 added then takes its share (4,44 / 5,56), each share in the product's ICMS base.
+    ''' </summary>
+    <Fact>
+    Public Sub Frete_Da_Entrega_Vai_Aos_Produtos_E_Ao_Total()
+        Dim Venda As Classe_Movimento_Saida_Tela_Saida = Nothing
+        Dim Itens As New List(Of Movimento_Item)
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Venda = New Classe_Movimento_Saida_Tela_Saida(True)
+                Venda.Nova_Linha()
+                For Each Valor In {20D, 25D}
+                    Dim Item As New Movimento_Item_Saida
+                    Item.Linha_Banco_Dados.Tipo = "P"
+                    Item.Quantidade = 1D
+                    Item.Preco_Unitario = Valor
+                    Venda.Adiciona_Prod_Serv(Item).Wait()
+                    Itens.Add(Item)
+                    If Valor <> 20D Then Continue For
+                    Venda.Controlador_Movimento_Entrega.Valor_Frete_Selecionado = 10D
+                    Venda.Controlador_Movimento_Entrega.Gravar_Dados_Movimento()
+                    Assert.Equal({10D, 30D}, {Item.Linha_Banco_Dados.Frete_Valor, Venda.Linha.Preco_Final_Somado})
+                Next
+            End Sub)
+        Assert.Equal({4.44D, 5.56D, 24.44D}, {Itens(0).Linha_Banco_Dados.Frete_Valor, Itens(1).Linha_Banco_Dados.Frete_Valor, Itens(0).Linha_Banco_Dados.ICMS_Normal_Base})
+        Assert.Equal(55D, Venda.Linha.Preco_Final_Somado)
+    End Sub
+
+    ''' <summary>
+    ''' Two sales in a row on one controller, each with a delivery the panel writes before the sale's first F2 (10,00, then
+    ''' 7,00): the sale's save makes the delivery the sale's, the next sale starts with none, and sale 1 read again shows its own.
+    ''' </summary>
+    <Fact>
+    Public Sub Cada_Venda_Tem_A_Sua_Entrega()
+        Dim Venda As Classe_Movimento_Saida_Tela_Saida = Nothing
+        Dim Fretes_Novos As New List(Of Decimal), Da_Venda As New List(Of Boolean)
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Venda = New Classe_Movimento_Saida_Tela_Saida(True)
+                For Each Frete In {10D, 7D}
+                    Venda.Nova_Linha()
+                    Dim Entrega = Venda.Controlador_Movimento_Entrega
+                    Fretes_Novos.Add(Entrega.Valor_Frete_Selecionado)
+                    Entrega.Valor_Frete_Selecionado = Frete
+                    Entrega.Gravar_Linha()
+                    Dim Item = Venda.Controlador_Itens.Instanciar_Linha()
+                    Item.Linha_Banco_Dados.Ordem_Prod_Serv = 5
+                    Item.Quantidade = 1D
+                    Venda.Controlador_Itens.Lista_Adiciona_Linha(Item)
+                    Venda.Gravar()
+                    Da_Venda.Add(Entrega.Linha.Ordem_Movimento = Venda.Linha.Ordem)
+                Next
+            End Sub)
+        Assert.Equal({0D, 0D}, Fretes_Novos)
+        Assert.Equal({True, True}, Da_Venda)
+        Assert.Equal(2, Servidor.Comandos.Where(Function(C) C.StartsWith("INSERT [dbo].[Movimento_Entrega]")).Count())
+
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub() Assert.True(Venda.Acha1(1L)),
+            New Dictionary(Of String, IEnumerable) From {
+                {"Movimento", {New Movimento With {.Ordem = 1, .Sequencia = 101, .Ordem_Filial = 3, .Entrada_Saida = "S"}}},
+                {"Movimento_Entrega", {New Movimento_Entrega With {.Ordem = 4, .Ordem_Movimento = 1, .Valor_Frete = 10D}}}})
+        Assert.Equal(10D, Venda.Controlador_Movimento_Entrega.Valor_Frete_Selecionado)
+    End Sub
+
 End Class

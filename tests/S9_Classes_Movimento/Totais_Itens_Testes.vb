@@ -20,8 +20,7 @@ Public Class Totais_Itens_Testes
             Movimento.Controlador_Itens.Lista_Adiciona_Linha(Item)
             Itens.Add(Item)
         Next
-        Itens(2).Linha_Banco_Dados.Ordem = 9
-        Movimento.Controlador_Itens.Marca_Linha_Excluida(Itens(2))
+        Itens(2).Linha_Banco_Dados.Linha_Excluida = True
 
         Dim Totais = Movimento.Totalizador_Exportacao
         Movimento.Calcula_Frete_Valor_Somado(Totais)

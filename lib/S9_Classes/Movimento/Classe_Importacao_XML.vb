@@ -335,13 +335,15 @@ Public Class Classe_Importacao_XML
 
     ''' <summary>
     ''' The XML item's unit price (its value over the entry's whole quantity), the item's share of
-    ''' its discount, the CFOP of entry and taxes on the item (its quantity is set already).
+    ''' its discount, freight and other expenses, the CFOP of entry and taxes on the item (its quantity is set already).
     ''' </summary>
     Public Shared Sub Preencher_Item(Item As Movimento_Item, Det As nfeProc.Tdet, Quantidade_Total As Decimal, Importar_ICMS As Boolean)
         If Det Is Nothing OrElse Quantidade_Total <= 0 Then Exit Sub
         Item.Preco_Unitario = Math.Round(Det.prod.vProd / Quantidade_Total, 4)
         Item.Desconto_Valor = Math.Round(Det.prod.vDesc * Item.Quantidade / Quantidade_Total, 2)
         With Item.Linha_Banco_Dados
+            .Frete_Valor = Math.Round(Det.prod.vFrete * Item.Quantidade / Quantidade_Total, 2)
+            .Despesa_Acessoria = Math.Round(Det.prod.vOutro * Item.Quantidade / Quantidade_Total, 2)
             .CFOP_NF = CFOP_Entrada(Det.prod.CFOP)
             If Det.imposto Is Nothing Then Exit Sub
             If Importar_ICMS AndAlso Det.imposto.ICMS IsNot Nothing AndAlso Det.imposto.ICMS.Grupo IsNot Nothing Then

@@ -330,10 +330,13 @@ Public MustInherit Class Classe_Movimento
         End Get
     End Property
 
-    ''' <summary>The delivery of the movement.</summary>
+    ''' <summary>The delivery of the movement, read for it on first use.</summary>
     Public ReadOnly Property Controlador_Movimento_Entrega As Classe_Movimento_Entrega
         Get
-            If _Controlador_Movimento_Entrega Is Nothing Then _Controlador_Movimento_Entrega = New Classe_Movimento_Entrega(Me)
+            If _Controlador_Movimento_Entrega Is Nothing Then
+                _Controlador_Movimento_Entrega = New Classe_Movimento_Entrega(Me)
+                _Controlador_Movimento_Entrega.Pesquisar(If(Linha Is Nothing, 0, Linha.Ordem))
+            End If
             Return _Controlador_Movimento_Entrega
         End Get
     End Property
@@ -677,7 +680,7 @@ Public MustInherit Class Classe_Movimento
 #End Region
 
 #Region "Linha"
-    ''' <summary>A new movement of the current branch, dated today, with no items, fiscal documents or settlement.</summary>
+    ''' <summary>A new movement of the current branch, dated today, with no items, fiscal documents, settlement or delivery.</summary>
     Public Overrides Sub Nova_Linha()
         MyBase.Nova_Linha()
         If Ambiente.Filial_Atual.Instancia IsNot Nothing Then Linha.Ordem_Filial = CInt(Ambiente.Filial_Atual.Instancia.Ordem)
@@ -689,6 +692,7 @@ Public MustInherit Class Classe_Movimento
             _Controlador_Documentos_Fiscais.Nota_Consumidor = Nothing
         End If
         If _Controlador_Formas_Recebimento_Pagamento IsNot Nothing Then _Controlador_Formas_Recebimento_Pagamento.Nova_Linha()
+        If _Controlador_Movimento_Entrega IsNot Nothing Then _Controlador_Movimento_Entrega.Pesquisar(0)
         ' The new movement's note asks its own exit date.
         Limpar_Hora_Saida_NFe()
         Linha.Entrada_Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Entrada_Saida_Enum))
@@ -723,6 +727,7 @@ Public MustInherit Class Classe_Movimento
         Controlador_Itens.Pesquisar()
         Controlador_Documentos_Fiscais.Pesquisar(Linha.Ordem)
         If Controlador_Documentos_Fiscais.Nota_Consumidor IsNot Nothing Then Controlador_Documentos_Fiscais.Inicializa_Nota_Consumidor()
+        If _Controlador_Movimento_Entrega IsNot Nothing Then _Controlador_Movimento_Entrega.Pesquisar(Linha.Ordem)
         RaiseEvent Controlador_Itens_Pesquisa_Concluida()
         ' The row keeps who held the movement when it was read (the screen decides by it); the
         ' current employee takes it now when it was free, or waits in its queue.
@@ -773,6 +778,8 @@ Public MustInherit Class Classe_Movimento
             Preencher_Pesquisa()
             MyBase.Gravar_Linha()
             Gravar_Documentos_Fiscais()
+            ' A delivery the panel wrote before the movement had its key becomes the movement's.
+            If _Controlador_Movimento_Entrega IsNot Nothing AndAlso Not _Controlador_Movimento_Entrega.Linha_Nova AndAlso _Controlador_Movimento_Entrega.Linha.Ordem_Movimento = 0 Then _Controlador_Movimento_Entrega.Gravar_Linha()
             If _Controlador_DAV IsNot Nothing Then _Controlador_DAV.Gravar(Linha.Ordem)
             Movimento_Alterado = False
             Guardar_Linha_Original()
@@ -912,13 +919,14 @@ Public MustInherit Class Classe_Movimento
     ''' <summary>
     ''' Adds the item being entered (Controlador_Itens.Linha) to the movement's items, checked first
     ''' when Validar, with its CFOP (Configura_CFOP_Item); an effected movement takes no more items.
-    ''' The totals are worked out again.
+    ''' A movement with freight or expenses shares them again (Configurar_Impostos_Itens). The totals are worked out again.
     ''' </summary>
     Public Overridable Sub Adiciona_Prod_Serv(Validar As Boolean)
         Verifica_Movimento_Nao_Efetivado()
         If Validar Then Controlador_Itens.Validar_Item(Controlador_Itens.Linha, True)
         Configura_CFOP_Item(Controlador_Itens.Linha)
         Controlador_Itens.Lista_Adiciona_Linha(Controlador_Itens.Linha)
+        If Linha.Frete_Valor_Somado <> 0 OrElse Linha.Despesa_Acessoria <> 0 Then Controlador_Itens.Configurar_Impostos_Itens()
         Movimento_Alterado = True
         Calcula_Campos_Totalizadores(Nothing)
     End Sub

@@ -88,9 +88,9 @@ Public Class Classe_Movimento_Entrega
         Return Linha IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(Linha.Tipo_Endereco)
     End Function
 
-    ''' <summary>Reads the delivery of the movement, a new one when it has none (Pesquisas_Concluidas tells the screen).</summary>
+    ''' <summary>Reads the delivery of the movement, a new one when it has none or is not written yet (Pesquisas_Concluidas tells the screen).</summary>
     Public Overloads Sub Pesquisar(Ordem_Movimento As Integer)
-        If Not Acha1(Function(E) E.Ordem_Movimento = Ordem_Movimento, Nothing, True) Then
+        If Ordem_Movimento = 0 OrElse Not Acha1(Function(E) E.Ordem_Movimento = Ordem_Movimento, Nothing, True) Then
             Nova_Linha()
             Linha.Ordem_Movimento = Ordem_Movimento
         End If
@@ -126,10 +126,12 @@ Public Class Classe_Movimento_Entrega
         Envia_Propriedade_Alterada("Valor_Frete_Selecionado")
     End Sub
 
-    ''' <summary>Puts the delivery's freight in the movement.</summary>
+    ''' <summary>Puts the delivery's freight in the movement, shared among its products (Configurar_Impostos_Itens), and shows the totals.</summary>
     Public Sub Gravar_Dados_Movimento()
         If _Controlador_Movimento.Linha Is Nothing OrElse Linha Is Nothing Then Exit Sub
         _Controlador_Movimento.Linha.Frete_Valor_Somado = Linha.Valor_Frete
+        _Controlador_Movimento.Controlador_Itens.Configurar_Impostos_Itens()
+        _Controlador_Movimento.Carregar_Totais_Tela_Movimento()
     End Sub
 
     ''' <summary>Writes the delivery tied to the movement.</summary>

@@ -210,7 +210,7 @@ Public MustInherit Class Classe_Movimento_Item
 
     ''' <summary>
     ''' Removes an item: one never written leaves the list, one already written is marked and
-    ''' deleted when the movement is written.
+    ''' deleted when the movement is written. The products left share the freight and expenses again.
     ''' </summary>
     Public Sub Marca_Linha_Excluida(Item As Movimento_Item)
         If Item.Linha_Banco_Dados.Ordem = 0 Then
@@ -219,6 +219,7 @@ Public MustInherit Class Classe_Movimento_Item
             Item.Linha_Banco_Dados.Linha_Excluida = True
         End If
         If Item Is _Linha Then Linha = Nothing
+        Configurar_Impostos_Itens()
         Avisar_Lista_Alterada()
     End Sub
 #End Region
