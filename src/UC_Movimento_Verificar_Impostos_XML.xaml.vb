@@ -18,6 +18,13 @@ Public Class VerificarImpostosXml
         End Get
     End Property
 
+    ''' <summary>The PIS/COFINS situations the PIS/COFINS tab offers (those of the tax class register).</summary>
+    Public ReadOnly Property Fonte_Dados_PIS_COFINS As List(Of Fonte_Dados_PIS_COFINS)
+        Get
+            Return Classe_Fonte_Dados_Basica(Of Fonte_Dados_PIS_COFINS).Instancia.Lista
+        End Get
+    End Property
+
     Private _Item_Selecionado As Movimento_Item
     Public ReadOnly Property Item_Selecionado As Movimento_Item
         Get

@@ -29,9 +29,10 @@ Public Class Impostos_Itens_Testes
         Assert.Equal(18.6D, Lista(0).Linha_Banco_Dados.ICMS_Normal_Valor)
         Assert.Equal({2.33D, 1D, 4.67D, 2D}, {Lista(0).Linha_Banco_Dados.Frete_Valor, Lista(0).Linha_Banco_Dados.Despesa_Acessoria, Lista(1).Linha_Banco_Dados.Frete_Valor, Lista(1).Linha_Banco_Dados.Despesa_Acessoria})
 
-        ' A product removed leaves its share to the one left.
+        ' A product removed leaves its share to the one left, and the movement's total is worked out again.
         Itens.Marca_Linha_Excluida(Lista(1))
         Assert.Equal({7D, 3D, 110D}, {Lista(0).Linha_Banco_Dados.Frete_Valor, Lista(0).Linha_Banco_Dados.Despesa_Acessoria, Lista(0).Linha_Banco_Dados.ICMS_Normal_Base})
+        Assert.Equal(110D, Movimento.Linha.Preco_Final_Somado)
     End Sub
 
 End Class

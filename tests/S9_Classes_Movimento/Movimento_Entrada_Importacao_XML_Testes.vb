@@ -49,23 +49,38 @@ Public Class Movimento_Entrada_Importacao_XML_Testes
         Assert.Equal("1102", Item.Linha_Banco_Dados.CFOP_NF)
         Assert.Equal("102", Item.Linha_Banco_Dados.ICMS_CST_CSOSN)
         Assert.Equal("49", Item.Linha_Banco_Dados.PIS_COFINS_CST)
+
+        ' A det of 3 units over three rows of 1: each row its share, the last what the others left, so that they add up.
+        Dim Det_3 = nfeProc.Ler(New StringReader(Nota.Replace("<vDesc>6.00</vDesc>", "<vFrete>1.00</vFrete><vDesc>6.00</vDesc><vOutro>2.00</vOutro>"))).NFe.infNFe.det(0)
+        Dim Linhas = Enumerable.Range(0, 3).Select(Function(I) New Movimento_Item_Importacao_XML With {.Quantidade = 1}).ToList()
+        For i = 0 To 2
+            Classe_Importacao_XML.Preencher_Item(Linhas(i), Det_3, 3, True, Linhas.Take(i))
+        Next
+        Assert.Equal({0.33D, 0.33D, 0.34D}, Linhas.Select(Function(L) L.Linha_Banco_Dados.Frete_Valor))
+        Assert.Equal({0.67D, 0.67D, 0.66D}, Linhas.Select(Function(L) L.Linha_Banco_Dados.Despesa_Acessoria))
     End Sub
 
     ''' <summary>
     ''' The settings offer taking the ICMS from the XML (an option other than not importing it); with it, an item of ICMS00
-    ''' (base 100,00 at 18 %: 18,00), 5 x 20,00, carries the XML's CST, base, rate and value.
+    ''' (base 106,00 at 18 %: 19,08), 5 x 20,00, carries the XML's CST, base, rate and value; split over grades of 3 and 2, each
+    ''' row carries its share of the base and value (63,60 / 11,45 and 42,40 / 7,63).
     ''' </summary>
     <Fact>
     Public Sub Item_Importado_Com_O_ICMS_Do_XML_Toma_Base_Aliquota_E_Valor()
         Dim Nao_Importar = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Movimento.Importar_XML_ICMS.Nao_Importar_Impostos_ICMS_do_XML)
         Assert.Contains(JaltaRio_Funcoes.Ex_Enumeradores.Listar(Of S9_Ambiente.Enumerador.Movimento.Importar_XML_ICMS)(Nothing), Function(O) Not O.Codigo.Equals(Nao_Importar))
         Dim Det = nfeProc.Ler(New StringReader(Nota.Replace("<ICMSSN102><orig>0</orig><CSOSN>102</CSOSN></ICMSSN102>",
-                                                             "<ICMS00><orig>0</orig><CST>00</CST><vBC>100.00</vBC><pICMS>18.00</pICMS><vICMS>18.00</vICMS></ICMS00>"))).NFe.infNFe.det(0)
+                                                             "<ICMS00><orig>0</orig><CST>00</CST><vBC>106.00</vBC><pICMS>18.00</pICMS><vICMS>19.08</vICMS></ICMS00>"))).NFe.infNFe.det(0)
         Dim Item As New Movimento_Item_Importacao_XML With {.Quantidade = 5}
         Classe_Importacao_XML.Preencher_Item(Item, Det, 5, True)
         With Item.Linha_Banco_Dados
-            Assert.Equal({"00", "100", "18", "18"}, {.ICMS_CST_CSOSN, .ICMS_Normal_Base.ToString("0"), .ICMS_Normal_Percentual.ToString("0"), .ICMS_Normal_Valor.ToString("0")})
+            Assert.Equal("00", .ICMS_CST_CSOSN)
+            Assert.Equal({106D, 18D, 19.08D}, {.ICMS_Normal_Base, .ICMS_Normal_Percentual, .ICMS_Normal_Valor})
         End With
+        Dim Tres As New Movimento_Item_Importacao_XML With {.Quantidade = 3}, Dois As New Movimento_Item_Importacao_XML With {.Quantidade = 2}
+        Classe_Importacao_XML.Preencher_Item(Tres, Det, 5, True)
+        Classe_Importacao_XML.Preencher_Item(Dois, Det, 5, True, {Tres})
+        Assert.Equal({63.6D, 11.45D, 42.4D, 7.63D}, {Tres.Linha_Banco_Dados.ICMS_Normal_Base, Tres.Linha_Banco_Dados.ICMS_Normal_Valor, Dois.Linha_Banco_Dados.ICMS_Normal_Base, Dois.Linha_Banco_Dados.ICMS_Normal_Valor})
     End Sub
 
     <Fact>

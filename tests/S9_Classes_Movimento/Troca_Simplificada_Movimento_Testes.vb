@@ -72,6 +72,10 @@ Public Class Troca_Simplificada_Movimento_Testes
         Vendido.Linha_Banco_Dados.Estoque_Efetivado = 2D
 
         Assert.Equal("", Venda.Adicionar_Prod_Serv_Troca_Simplificada({Vendido}))
+        ' Given back twice it is refused; removed from the exchange, it may be given back again.
+        Assert.EndsWith("já foi devolvido nesta troca.", Venda.Adicionar_Prod_Serv_Troca_Simplificada({Vendido}))
+        Devolucao.Controlador_Itens.Marca_Linha_Excluida(Assert.Single(Devolucao.Controlador_Itens.Lista_Sem_Excluidos))
+        Assert.Equal("", Venda.Adicionar_Prod_Serv_Troca_Simplificada({Vendido}))
 
         Assert.Equal(0D, Assert.Single(Devolucao.Controlador_Itens.Lista_Sem_Excluidos).Linha_Banco_Dados.Estoque_Efetivado)
         Assert.Equal(20D, Venda.Valor_Total_Produtos_Trocados)

@@ -312,9 +312,10 @@ Public Class Classe_Importacao_XML
         For Each Linha In Lista_Produtos_Enviados_Encontrados
             Atualiza_Quantidade_Multiplicado_Caixas_Com(Linha)
             Dim Quantidade_Total = Linha.Quantidade_XML * If(Linha.Caixa_Com <= 0, 1D, Linha.Caixa_Com)
-            For Each Item In Itens_Da_Linha(Linha)
-                Preencher_Item(Item, Linha.Item_XML, Quantidade_Total, Importar_ICMS)
-                Controlador_Movimento.Adiciona_Prod_Serv(Item)
+            Dim Itens = Itens_Da_Linha(Linha)
+            For i = 0 To Itens.Count - 1
+                Preencher_Item(Itens(i), Linha.Item_XML, Quantidade_Total, Importar_ICMS, Itens.Take(i))
+                Controlador_Movimento.Adiciona_Prod_Serv(Itens(i))
             Next
         Next
         Corrigir_Valores_CST_CSOSN_Nao_Utilizada()
@@ -335,23 +336,29 @@ Public Class Classe_Importacao_XML
 
     ''' <summary>
     ''' The XML item's unit price (its value over the entry's whole quantity), the item's share of
-    ''' its discount, freight and other expenses, the CFOP of entry and taxes on the item (its quantity is set already).
+    ''' its discount, freight and other expenses (and of its ICMS base and value), the CFOP of entry and taxes on the item (its
+    ''' quantity is set already). Anteriores are the det's items filled before this one: the one that completes the det's
+    ''' quantity takes what they left, so that the shares add up to the det's.
     ''' </summary>
-    Public Shared Sub Preencher_Item(Item As Movimento_Item, Det As nfeProc.Tdet, Quantidade_Total As Decimal, Importar_ICMS As Boolean)
+    Public Shared Sub Preencher_Item(Item As Movimento_Item, Det As nfeProc.Tdet, Quantidade_Total As Decimal, Importar_ICMS As Boolean, Optional Anteriores As IEnumerable(Of Movimento_Item) = Nothing)
         If Det Is Nothing OrElse Quantidade_Total <= 0 Then Exit Sub
+        Dim Antes = If(Anteriores, New List(Of Movimento_Item)).ToList()
+        Dim Ultimo = Antes.Sum(Function(I) I.Quantidade) + Item.Quantidade >= Quantidade_Total
+        Dim Parte = Function(Valor As Decimal, Campo As Func(Of View_Movimento_Prod_Serv, Decimal)) _
+                        If(Ultimo, Valor - Antes.Sum(Function(I) Campo(I.Linha_Banco_Dados)), Math.Round(Valor * Item.Quantidade / Quantidade_Total, 2))
         Item.Preco_Unitario = Math.Round(Det.prod.vProd / Quantidade_Total, 4)
-        Item.Desconto_Valor = Math.Round(Det.prod.vDesc * Item.Quantidade / Quantidade_Total, 2)
+        Item.Desconto_Valor = Parte(Det.prod.vDesc, Function(L) L.Desconto_Valor)
         With Item.Linha_Banco_Dados
-            .Frete_Valor = Math.Round(Det.prod.vFrete * Item.Quantidade / Quantidade_Total, 2)
-            .Despesa_Acessoria = Math.Round(Det.prod.vOutro * Item.Quantidade / Quantidade_Total, 2)
+            .Frete_Valor = Parte(Det.prod.vFrete, Function(L) L.Frete_Valor)
+            .Despesa_Acessoria = Parte(Det.prod.vOutro, Function(L) L.Despesa_Acessoria)
             .CFOP_NF = CFOP_Entrada(Det.prod.CFOP)
             If Det.imposto Is Nothing Then Exit Sub
             If Importar_ICMS AndAlso Det.imposto.ICMS IsNot Nothing AndAlso Det.imposto.ICMS.Grupo IsNot Nothing Then
                 Dim G = Det.imposto.ICMS.Grupo
                 .ICMS_CST_CSOSN = If(String.IsNullOrEmpty(G.CSOSN), G.CST, G.CSOSN)
-                .ICMS_Normal_Base = G.vBC
+                .ICMS_Normal_Base = Parte(G.vBC, Function(L) L.ICMS_Normal_Base)
                 .ICMS_Normal_Percentual = G.pICMS
-                .ICMS_Normal_Valor = G.vICMS
+                .ICMS_Normal_Valor = Parte(G.vICMS, Function(L) L.ICMS_Normal_Valor)
             End If
             If Det.imposto.IPI IsNot Nothing AndAlso Det.imposto.IPI.IPITrib IsNot Nothing Then .IPI_CST = Det.imposto.IPI.IPITrib.CST
             If Det.imposto.PIS IsNot Nothing Then

@@ -210,7 +210,8 @@ Public MustInherit Class Classe_Movimento_Item
 
     ''' <summary>
     ''' Removes an item: one never written leaves the list, one already written is marked and
-    ''' deleted when the movement is written. The products left share the freight and expenses again.
+    ''' deleted when the movement is written. The products left share the freight and expenses again,
+    ''' and the movement's totals are worked out again (Carregar_Totais_Tela_Movimento).
     ''' </summary>
     Public Sub Marca_Linha_Excluida(Item As Movimento_Item)
         If Item.Linha_Banco_Dados.Ordem = 0 Then
@@ -220,6 +221,7 @@ Public MustInherit Class Classe_Movimento_Item
         End If
         If Item Is _Linha Then Linha = Nothing
         Configurar_Impostos_Itens()
+        If Controlador_Movimento IsNot Nothing Then Controlador_Movimento.Carregar_Totais_Tela_Movimento()
         Avisar_Lista_Alterada()
     End Sub
 #End Region

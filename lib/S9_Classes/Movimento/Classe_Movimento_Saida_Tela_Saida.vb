@@ -167,7 +167,7 @@ Public Class Classe_Movimento_Saida_Tela_Saida
     ''' <summary>Whether the sale item of the key was given back in this exchange (and not removed from it since).</summary>
     Private Function Ja_Devolvido(Ordem_Item As Integer) As Boolean
         Dim Devolvido As Movimento_Item = Nothing
-        Return Ordem_Item <> 0 AndAlso _Itens_Devolvidos.TryGetValue(Ordem_Item, Devolvido) AndAlso Not Devolvido.Linha_Banco_Dados.Linha_Excluida
+        Return Ordem_Item <> 0 AndAlso _Itens_Devolvidos.TryGetValue(Ordem_Item, Devolvido) AndAlso Devolvido.Controlador_Movimento_Item.Lista_Sem_Excluidos.Contains(Devolvido)
     End Function
 
     ''' <summary>The return of the exchange that refers to the sale of the key, started when there is none yet.</summary>
