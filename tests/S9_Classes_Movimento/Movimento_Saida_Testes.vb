@@ -469,4 +469,49 @@ Public Class Movimento_Saida_Testes
         Assert.Equal(10D, Venda.Controlador_Movimento_Entrega.Valor_Frete_Selecionado)
     End Sub
 
+    ''' <summary>
+    ''' The delivery panel of a sale of P1 2 × 10,00 and P2 1 × 25,00 (a service beside them counts no unit) with 12 kg typed: the
+    ''' weight is the sale's Peso_Final, and the freights with prices for SP are listed with their values for it, in São Paulo (the
+    ''' capital) the own fleet per item 14,00, the carrier per parcel 12,00 with its customer/supplier register, the per-weight one
+    ''' 28,00 (10–50 kg); in Campinas 21,00, 18,00, 28,00; one with prices for RJ only is not listed.
+    ''' </summary>
+    <Fact>
+    Public Sub Entrega_Lista_Os_Fretes_Do_Estado_Com_Os_Valores_Da_Venda_E_O_Peso_Vai_A_Venda()
+        Dim Venda As Classe_Movimento_Saida_Tela_Saida = Nothing
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Venda = New Classe_Movimento_Saida_Tela_Saida(True)
+                Venda.Nova_Linha()
+                For Each Dados In {("P", 2D, 10D), ("P", 1D, 25D), ("V", 4D, 5D)}
+                    Dim Item As New Movimento_Item_Saida
+                    Item.Linha_Banco_Dados.Tipo = Dados.Item1
+                    Item.Quantidade = Dados.Item2
+                    Item.Preco_Unitario = Dados.Item3
+                    Venda.Adiciona_Prod_Serv(Item).Wait()
+                Next
+                Venda.Controlador_Movimento_Entrega.Peso = 12D
+            End Sub)
+        Assert.Equal(12D, Venda.Linha.Peso_Final)
+
+        Dim Estado = Function(Tipo As String, Uf As String)
+                         Return New Frete_Estado With {.Estado = Uf, .Capital = "São Paulo", .Tipo_Calculo = Tipo, .Capital_Item_Primeiro = 10D, .Capital_Item_Adicional = 2D,
+                                                       .Interior_Item_Primeiro = 15D, .Interior_Item_Adicional = 3D, .Capital_Encomenda = 12D, .Interior_Encomenda = 18D}
+                     End Function
+        Dim Por_Peso = Estado("P", "SP")
+        Por_Peso.Frete_Peso.Add(New Frete_Peso With {.Peso_Inicial = 0D, .Peso_Final = 10D, .Valor_Primeiro = 8D, .Valor_Adicional = 1D})
+        Por_Peso.Frete_Peso.Add(New Frete_Peso With {.Peso_Inicial = 10D, .Peso_Final = 50D, .Valor_Primeiro = 20D, .Valor_Adicional = 4D})
+        Dim Fretes = {New Frete With {.Ordem = 1, .Codigo = "FP", .Nome = "Frota própria", .Tipo_Transporte = "P", .Frete_Estado = {Estado("I", "SP")}},
+                      New Frete With {.Ordem = 2, .Codigo = "FT", .Nome = "Transportadora T1", .Tipo_Transporte = "T", .Frete_Estado = {Estado("E", "SP")}},
+                      New Frete With {.Ordem = 3, .Codigo = "FW", .Nome = "Frota por peso", .Tipo_Transporte = "P", .Frete_Estado = {Por_Peso}},
+                      New Frete With {.Ordem = 4, .Codigo = "FR", .Nome = "Frota do Rio", .Tipo_Transporte = "P", .Frete_Estado = {Estado("E", "RJ")}}}
+        Dim Entrega = Venda.Controlador_Movimento_Entrega
+        For Each Cidade In {"São Paulo", "Campinas"}
+            Dim Linhas = Classe_Movimento_Entrega.Montar_Linhas_Frete(Fretes, {New Frete_Transportadora With {.Ordem_Frete = 2, .Ordem_Cli_For = 40}}, "SP", Cidade,
+                                                                     Entrega.Quantidade_Itens, Entrega.Peso)
+            Assert.Equal({"FW", "FP", "FT"}, Linhas.Select(Function(L) L.Codigo_Frete))
+            Assert.Equal(If(Cidade = "Campinas", {28D, 21D, 18D}, {28D, 14D, 12D}), Linhas.Select(Function(L) L.Valor_Frete))
+            Assert.Equal({0, 0, 40}, Linhas.Select(Function(L) L.Ordem_Frete))
+        Next
+    End Sub
+
 End Class

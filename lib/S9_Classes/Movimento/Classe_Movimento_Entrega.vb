@@ -83,6 +83,85 @@ Public Class Classe_Movimento_Entrega
         End Set
     End Property
 
+    ''' <summary>The movement's gross weight (Peso_Final), which the per-weight freights use.</summary>
+    Public Property Peso As Decimal
+        Get
+            Return If(_Controlador_Movimento.Linha Is Nothing, 0D, _Controlador_Movimento.Linha.Peso_Final)
+        End Get
+        Set(value As Decimal)
+            If _Controlador_Movimento.Linha Is Nothing Then Exit Property
+            _Controlador_Movimento.Linha.Peso_Final = value
+            Envia_Propriedade_Alterada("Peso")
+        End Set
+    End Property
+
+    ''' <summary>The units of the products left in the movement (no services), which the per-item freights use.</summary>
+    Public ReadOnly Property Quantidade_Itens As Decimal
+        Get
+            Return _Controlador_Movimento.Controlador_Itens.Lista_Produtos_Sem_Excluidos.Sum(Function(I) I.Quantidade)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The active freights with prices for the delivery's state, each with its value for this delivery (Montar_Linhas_Frete),
+    ''' read on each use.
+    ''' </summary>
+    Public ReadOnly Property Linhas_Frete As List(Of View_Frete_Simples)
+        Get
+            If Linha Is Nothing OrElse String.IsNullOrEmpty(Linha.Estado) Then Return New List(Of View_Frete_Simples)
+            Dim Estado = Linha.Estado
+            Using Contexto As New S9DbContext(S9DbContext.Conexao)
+                Dim Fretes = Contexto.Set(Of Frete)().AsNoTracking().Include("Frete_Estado.Frete_Peso").
+                    Where(Function(F) Not F.Inativo AndAlso F.Frete_Estado.Any(Function(E) E.Estado = Estado)).ToList()
+                Dim Ordens = Fretes.Select(Function(F) F.Ordem).ToList()
+                Dim Transportadoras = Contexto.Set(Of Frete_Transportadora)().AsNoTracking().Where(Function(T) Ordens.Contains(T.Ordem_Frete)).ToList()
+                Return Montar_Linhas_Frete(Fretes, Transportadoras, Estado, Linha.Cidade, Quantidade_Itens, Peso)
+            End Using
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The rows of the freights with prices for the state, by name: the capital's prices when the city is the state's Capital,
+    ''' else the interior's; per item ("I") the first unit and each further one, per parcel ("E") the parcel's value, per weight
+    ''' ("P") the first unit and each further one of the weight's range (a weight no range holds gives no row). A carrier's row
+    ''' has its customer/supplier register (Frete_Transportadora.Ordem_Cli_For) in Ordem_Frete.
+    ''' </summary>
+    Public Shared Function Montar_Linhas_Frete(Fretes As IEnumerable(Of Frete), Transportadoras As IEnumerable(Of Frete_Transportadora), Estado As String,
+                                               Cidade As String, Unidades As Decimal, Peso As Decimal) As List(Of View_Frete_Simples)
+        Dim Linhas As New List(Of View_Frete_Simples)
+        Dim Adicionais = Math.Max(Unidades - 1D, 0D)
+        For Each F In Fretes.OrderBy(Function(X) X.Nome)
+            Dim E = F.Frete_Estado.FirstOrDefault(Function(X) X.Estado = Estado)
+            If E Is Nothing Then Continue For
+            Dim Capital = String.Equals(If(Cidade, "").Trim(), If(E.Capital, "").Trim(), StringComparison.CurrentCultureIgnoreCase)
+            Dim Valor As Decimal
+            Select Case E.Tipo_Calculo
+                Case Classe_Frete_Relatorio.Por_Item
+                    Valor = If(Capital, E.Capital_Item_Primeiro + Adicionais * E.Capital_Item_Adicional, E.Interior_Item_Primeiro + Adicionais * E.Interior_Item_Adicional)
+                Case Classe_Frete_Relatorio.Por_Encomenda
+                    Valor = If(Capital, E.Capital_Encomenda, E.Interior_Encomenda)
+                Case Else
+                    Dim Faixa = E.Frete_Peso.OrderBy(Function(X) X.Peso_Inicial).FirstOrDefault(Function(X) Peso >= X.Peso_Inicial AndAlso Peso <= X.Peso_Final)
+                    If Faixa Is Nothing Then Continue For
+                    Valor = Faixa.Valor_Primeiro + Adicionais * Faixa.Valor_Adicional
+            End Select
+            Dim Transportadora = Transportadoras.FirstOrDefault(Function(T) T.Ordem_Frete = F.Ordem)
+            Linhas.Add(New View_Frete_Simples With {.Ordem = F.Ordem, .Codigo_Frete = F.Codigo, .Nome = F.Nome, .Tipo_Transporte = F.Tipo_Transporte,
+                                                    .Ordem_Frete = If(Transportadora Is Nothing, 0, Transportadora.Ordem_Cli_For), .Valor_Frete = Valor})
+        Next
+        Return Linhas
+    End Function
+
+    ''' <summary>
+    ''' The freight list follows the address (Linha), the weight and the items (announced by the screen as Quantidade_Itens,
+    ''' Peso_Itens); the weight shown follows the movement whose delivery is read (Linha).
+    ''' </summary>
+    Public Overrides Sub Envia_Propriedade_Alterada(Optional Propriedade As String = Nothing)
+        MyBase.Envia_Propriedade_Alterada(Propriedade)
+        If Propriedade = "Linha" Then MyBase.Envia_Propriedade_Alterada("Peso")
+        If Propriedade = "Linha" OrElse Propriedade = "Peso" OrElse Propriedade = "Quantidade_Itens" OrElse Propriedade = "Peso_Itens" Then MyBase.Envia_Propriedade_Alterada("Linhas_Frete")
+    End Sub
+
     ''' <summary>Whether the movement is to be delivered (an address was chosen).</summary>
     Public Function Possui_Entrega() As Boolean
         Return Linha IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(Linha.Tipo_Endereco)
