@@ -32,17 +32,19 @@ Public Class Classe_Calculo_Preco_Venda_Simplificado
     Public ReadOnly Property Detalhe_Fornecedor As New Detalhes_Sub_Tabela(Of Cli_For)(Conexao_Principal, "Codigo", "Nome", "Ordem")
     Public ReadOnly Property Detalhe_Fabricante As New Detalhes_Sub_Tabela(Of Fabricantes)(Conexao_Principal, "Codigo", "Nome", "Ordem")
 
-    ''' <summary>The price lists to choose the original and the destination from.</summary>
-    Public ReadOnly Property Tabelas_Preco As List(Of Tabelas_Preco)
+    ''' <summary>The price lists to choose the original and the destination from: each list's Ordem, shown by its name.</summary>
+    Public ReadOnly Property Tabelas_Preco As List(Of Opcao_Ordem_Detalhe(Of Integer))
         Get
             Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
-                Return Contexto.Set(Of Tabelas_Preco)().AsNoTracking().OrderBy(Function(T) T.Nome).ToList()
+                Return Contexto.Set(Of Tabelas_Preco)().AsNoTracking().OrderBy(Function(T) T.Nome).ToList().
+                    Select(Function(T) New Opcao_Ordem_Detalhe(Of Integer)(T.Ordem, T.Nome)).ToList()
             End Using
         End Get
     End Property
 
-    ''' <summary>The amounts the new prices can be rounded to.</summary>
-    Public ReadOnly Property Valores_Arredondar_Tabela_Preco As New List(Of Decimal) From {0.01D, 0.05D, 0.1D, 0.5D, 1D}
+    ''' <summary>The amounts the new prices can be rounded to, each shown as an amount (0,05).</summary>
+    Public ReadOnly Property Valores_Arredondar_Tabela_Preco As New List(Of Opcao_Ordem_Detalhe(Of Decimal))(
+        {0.01D, 0.05D, 0.1D, 0.5D, 1D}.Select(Function(V) New Opcao_Ordem_Detalhe(Of Decimal)(V, V.ToString("N2", Globalization.CultureInfo.GetCultureInfo("pt-BR")))))
 
     ''' <summary>The filters chosen, as keys (0 when none).</summary>
     Public Function Filtros() As Filtro_Produtos_Preco
