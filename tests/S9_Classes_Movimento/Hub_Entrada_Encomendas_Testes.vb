@@ -29,6 +29,23 @@ Public Class Hub_Entrada_Encomendas_Testes
             End Sub, New Dictionary(Of String, IEnumerable) From {{"Encomendas", Gravadas}})
     End Sub
 
+    ''' <summary>The notice way picked in the order's list by the name it shows (SMS) is the one the order writes.</summary>
+    <Fact>
+    Public Sub Forma_De_Aviso_Escolhida_E_Gravada_Na_Encomenda()
+        Const Tela = "Tela_Movimento_Encomenda", Combo = "ComboBox_Forma_Aviso"
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Controlador As New Classe_Movimento_Encomendas
+                Dim SMS = Controlador.Tipo_Aviso.Cast(Of Object)().Single(Function(T) CStr(Campos_Ligados_Testes.Ler(T, Campos_Ligados_Testes.Caminho(Tela, Combo, "DisplayMemberPath"))) = "SMS")
+                Campos_Ligados_Testes.Escrever(Controlador, Campos_Ligados_Testes.Caminho(Tela, Combo, "SelectedValue"), Campos_Ligados_Testes.Ler(SMS, Campos_Ligados_Testes.Caminho(Tela, Combo, "SelectedValuePath")))
+                Controlador.Detalhe_Cli_For.Valor_Salvar = 1
+                Controlador.Linha.Ordem_Prod_Serv = 5
+                Controlador.Quantidade = 1
+                Controlador.Gravar_Encomenda()
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Filiais", {New Filiais With {.Ordem = 3}}}, {"Cli_For", {New Cli_For With {.Ordem = 1, .Codigo = "C1"}}}})
+        Assert.Equal("SMS", CStr(Servidor.Inserida("Encomendas")("Tipo_Aviso")))
+    End Sub
+
     <Fact>
     Public Sub Pedidos_De_Compra_Um_Por_Fornecedor_E_Sem_Fornecedor_Ou_Coberta_Pelo_Estoque_Fica_De_Fora()
         ' Orders 5 and 6: the stock run reserved them 3 of 3 and 1 of 4; only what the stock does not cover is bought.

@@ -167,8 +167,9 @@ Public Class Classe_Movimento_Encomendas
         End Set
     End Property
 
-    ''' <summary>The ways the customer may be told.</summary>
-    Public ReadOnly Property Tipo_Aviso As New List(Of String) From {"Telefone", "E-mail", "SMS", "Pessoalmente"}
+    ''' <summary>The ways the customer may be told, each kept (Codigo) and shown (Nome) by its name, as the notice report records them.</summary>
+    Public ReadOnly Property Tipo_Aviso As List(Of JaltaRio_Funcoes.Enum_Combo) =
+        {"Telefone", "E-mail", "SMS", "Pessoalmente"}.Select(Function(T) New JaltaRio_Funcoes.Enum_Combo(T, T, T, Nothing)).ToList()
 
     Public Property Tipo_De_Aviso As String
         Get
