@@ -476,7 +476,7 @@ Public Class PlanoContasNivel3Tela
     End Sub
 
     Private Sub Selecionar_Item_da_Lista()
-        Dim itm As View_Plano_Contas3 = CType(Lista_Cadastrados.SelectedItem, View_Plano_Contas3)
+        Dim itm As Plano_Contas3 = CType(Lista_Cadastrados.SelectedItem, Plano_Contas3)
 
         If itm Is Nothing Then
             Exit Sub
@@ -540,7 +540,8 @@ Public Class PlanoContasNivel3Tela
 
         Me.Dispatcher.BeginInvoke(
                 Sub()
-
+                    Modulo_Animacoes.Ocultar_Tela(_Espera_Pesquisa, 300, 0, True)
+                    If e.Exception IsNot Nothing Then Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", e.Exception.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Media_195, Nothing, Filtro, Nothing, "", TextAlignment.Center, False, True, False)
                 End Sub)
     End Sub
 

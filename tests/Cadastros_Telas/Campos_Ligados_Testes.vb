@@ -110,6 +110,7 @@ Public Class Campos_Ligados_Testes
         Ligados("UC_Movimento_Importar_XML_Vendedores", GetType(Classe_Importacao_XML), "", "Vendedor1_Busca", "Vendedor1_Nome_Busca", "Vendedor2_Busca", "Vendedor2_Nome_Busca")
         Ligados("Tela_Rel_Comparativo_Vendas_Compras", GetType(Classe_Relatorio_Comparativo_Vendas_Compras), "", "cboMes", "cboAno")
         Ligados("UC_Movimento_Descontos_Acrescimos_Adm", GetType(Classe_Liberar_Limite_Desconto_Acrescimo_Movimento), "", "Desconto_Prod", "Desconto_Serv")
+        Ligados("Tela_Plano_Contas_Nivel3_Basico", GetType(Classe_Plano_Contas3), "", "Lista_Cadastrados")
     End Sub
 
     ''' <summary>
