@@ -5,7 +5,7 @@ Imports Xunit
 Public Class Funcionarios_Adicionar_Testes
 
     Private Shared Function Funcionario(Ordem As Integer) As Funcionarios
-        Return New Funcionarios With {.Ordem = Ordem, .Nome = "F" & Ordem}
+        Return New Funcionarios With {.Ordem = Ordem, .Nome = "F" & Ordem, .Apelido = "A" & Ordem}
     End Function
 
     <Fact>
@@ -18,6 +18,9 @@ Public Class Funcionarios_Adicionar_Testes
         Controlador.Incluir_Lista({Funcionario(2), Funcionario(1)})
         Assert.Equal({1, 2}, Controlador.Lista_Funcionarios_Adicionados.Select(Function(F) F.Ordem).ToArray())
         Assert.Equal({3}, Controlador.Funcionarios.Select(Function(F) F.Ordem).ToArray())
+        ' Both lists show each row by its Nome_Guuid (read as the screen's template reads it): the nickname.
+        Assert.Equal({"A1", "A2"}, Controlador.Lista_Funcionarios_Adicionados.Select(Function(F) CStr(CObj(F).Nome_Guuid)).ToArray())
+        Assert.Equal("A3", CStr(CObj(Controlador.Funcionarios(0)).Nome_Guuid))
 
         Controlador.Remover_Lista(False, {Controlador.Lista_Funcionarios_Adicionados(0)})
         Assert.Equal({2}, Controlador.Lista_Funcionarios_Adicionados.Select(Function(F) F.Ordem).ToArray())

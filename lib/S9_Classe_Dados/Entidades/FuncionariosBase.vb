@@ -26,6 +26,13 @@ Public Class FuncionariosBase
         End Set
     End Property
 
+    ''' <summary>The name the lists that pick employees show the employee by: the nickname.</summary>
+    Public ReadOnly Property Nome_Guuid As String
+        Get
+            Return Apelido
+        End Get
+    End Property
+
     Private _Apelido_Funcionario As String
     Public Property Apelido_Funcionario As String
         Get
