@@ -39,6 +39,8 @@ Public Class Pastas_Mensagens_Testes
         Dim Minhas = Estrutura.Itens.Last()
         Assert.Equal({"Agenda", "Bancos"}, Minhas.Itens.Select(Function(P) P.Pasta))
         Assert.Equal(1, Minhas.Quantidade)
+        ' The screen takes the folder clicked as the employee's folder and lists the messages of its Nome.
+        Assert.Equal("Bancos", DirectCast(CObj(Minhas.Itens(1)), S9_Classe_Dados.Funcionarios_Pastas_Mensagens).Nome)
     End Sub
 
 End Class

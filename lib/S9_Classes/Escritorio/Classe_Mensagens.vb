@@ -611,9 +611,20 @@ Public Class Classe_Mensagens
 
 #Region "Manutenção"
 
-    ''' <summary>A folder of an employee with how many messages it holds, for the maintenance screen.</summary>
+    ''' <summary>
+    ''' A folder of an employee with how many messages it holds, for the maintenance screen and the office screen's tree
+    ''' (which takes it as the employee's folder, Funcionarios_Pastas_Mensagens, by its Nome).
+    ''' </summary>
     Public Class Pasta_Gerenciador
+        Inherits Funcionarios_Pastas_Mensagens
         Public Property Pasta As String
+            Get
+                Return Nome
+            End Get
+            Set(value As String)
+                Nome = value
+            End Set
+        End Property
         Public Property Quantidade As Integer
         ''' <summary>The folders under it (the employee's own folders under Minhas Pastas).</summary>
         Public Property Itens As New ObservableCollection(Of Pasta_Gerenciador)
