@@ -28,4 +28,32 @@ Public Class ProdServ_Abas_Testes
         Assert.Equal("Quantidade", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Classe_ProdServ_Fracionamento.Validar(Fracionamento)).Nome_Campo)
     End Sub
 
+    ''' <summary>The prices tab's grid (View_Prod_Serv_Altera_Precos) gets, on its refresh, a row per price table with the current branch and its costs.</summary>
+    <Fact>
+    Public Sub Aba_de_precos_lista_uma_linha_por_tabela_com_a_filial_e_os_custos()
+        Dim Linhas As IEnumerable = Nothing
+        Dim Avisos As New List(Of String)
+        Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                 Dim Cadastro As New Classe_ProdServ
+                                                 AddHandler Cadastro.PropertyChanged, Sub(S, E) Avisos.Add(E.PropertyName)
+                                                 Cadastro.Controlador_Precos.Pesquisar(True)
+                                                 Linhas = CObj(Cadastro).View_Prod_Serv_Altera_Precos
+                                             End Sub, New Dictionary(Of String, IEnumerable) From {
+                                                 {"Tabelas_Preco", {New Tabelas_Preco With {.Ordem = 1, .Nome = "Varejo"}, New Tabelas_Preco With {.Ordem = 2, .Nome = "Atacado"}}},
+                                                 {"Prod_Serv_Precos", {New Prod_Serv_Precos With {.Ordem_Tabela_Preco = 1, .Preco = 10D}}},
+                                                 {"Filiais", {New Filiais With {.Ordem = 3, .Codigo = "001", .Razao_Social = "Matriz"}}},
+                                                 {"Prod_Serv_Filial", {New Prod_Serv_Filial With {.Ordem_Filial = 3, .Preco_Custo = 6.2D, .Preco_Custo_Medio = 5.9D}}}})
+
+        Assert.Contains("View_Prod_Serv_Altera_Precos", Avisos)
+        Dim Precos = Linhas.Cast(Of Object)().ToList()
+        Assert.Equal({"Varejo", "Atacado"}, Precos.Select(Function(L) CStr(L.Nome_Tabela_Preco)))
+        Assert.Equal({10D, 0D}, Precos.Select(Function(L) CDec(L.Preco_Tabela)))
+        Assert.All(Precos, Sub(L)
+                               Assert.Equal("001", CStr(L.Codigo_Filial))
+                               Assert.Equal("Matriz", CStr(L.Razao_Social_Filial))
+                               Assert.Equal(5.9D, CDec(L.Preco_Medio))
+                               Assert.Equal(6.2D, CDec(L.Ultimo_Preco))
+                           End Sub)
+    End Sub
+
 End Class

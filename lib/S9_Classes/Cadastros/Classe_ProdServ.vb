@@ -668,8 +668,18 @@ Public Class Classe_ProdServ
     Public ReadOnly Property Controlador_Precos As Classe_ProdServ_Precos
         Get
             Dim Ordem = If(Linha Is Nothing, 0, Linha.Ordem)
-            If _Controlador_Precos Is Nothing OrElse _Controlador_Precos.Ordem_Prod_Serv <> Ordem Then _Controlador_Precos = New Classe_ProdServ_Precos(Ordem)
+            If _Controlador_Precos Is Nothing OrElse _Controlador_Precos.Ordem_Prod_Serv <> Ordem Then
+                _Controlador_Precos = New Classe_ProdServ_Precos(Ordem)
+                AddHandler _Controlador_Precos.PropertyChanged, Sub(S, E) If E.PropertyName = "Lista" Then Envia_Propriedade_Alterada("View_Prod_Serv_Altera_Precos")
+            End If
             Return _Controlador_Precos
+        End Get
+    End Property
+
+    ''' <summary>The rows of the prices tab: the list of Controlador_Precos (the tab is told each time Controlador_Precos lists them anew).</summary>
+    Public ReadOnly Property View_Prod_Serv_Altera_Precos As IList
+        Get
+            Return Controlador_Precos.Lista
         End Get
     End Property
 

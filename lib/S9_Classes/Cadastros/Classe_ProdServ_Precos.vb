@@ -22,17 +22,28 @@ Public Class Classe_ProdServ_Precos
     Public Property Preco_Buscado As Decimal
 
     ''' <summary>
-    ''' Lists every price table with the product's price in it (0 when it has none); Atualizar reads them again even when
-    ''' already listed.
+    ''' Lists every price table with the product's price in it (0 when it has none), each with the current branch, the
+    ''' product's stock there and its average and last cost there; Atualizar reads them again even when already listed.
     ''' </summary>
     Public Overloads Sub Pesquisar(Atualizar As Boolean)
         If Lista_Tem_Registros AndAlso Not Atualizar Then Exit Sub
         Dim Produto = Ordem_Prod_Serv
+        Dim Filial = Ordem_Filial_Atual()
         Dim Linhas As List(Of View_Prod_Serv_Altera_Preco)
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
             Dim Precos = Contexto.Set(Of Prod_Serv_Precos)().AsNoTracking().Where(Function(P) P.Ordem_Prod_Serv = Produto).ToList()
             Linhas = Contexto.Set(Of Tabelas_Preco)().AsNoTracking().OrderBy(Function(T) T.Ordem).ToList().
                 Select(Function(T) Linha_Da_Tabela(T, Precos.FirstOrDefault(Function(P) P.Ordem_Tabela_Preco = T.Ordem))).ToList()
+            Dim Dados_Filial = Contexto.Set(Of Filiais)().AsNoTracking().FirstOrDefault(Function(F) F.Ordem = Filial)
+            Dim Custo = Contexto.Set(Of Prod_Serv_Filial)().AsNoTracking().FirstOrDefault(Function(C) C.Ordem_Prod_Serv = Produto AndAlso C.Ordem_Filial = Filial)
+            Dim Estoque = Classe_ProdServ_Estoque.Saldo(Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking(), Contexto.Set(Of Movimento)().AsNoTracking(), Produto, Filial)
+            For Each Item In Linhas
+                Item.Codigo_Filial = If(Dados_Filial Is Nothing, "", Dados_Filial.Codigo)
+                Item.Razao_Social_Filial = If(Dados_Filial Is Nothing, "", Dados_Filial.Razao_Social)
+                Item.Qtde_Estoque = Estoque
+                Item.Preco_Medio = If(Custo Is Nothing, 0D, Custo.Preco_Custo_Medio)
+                Item.Ultimo_Preco = If(Custo Is Nothing, 0D, Custo.Preco_Custo)
+            Next
         End Using
         _Marcados.Clear()
         Inicia_Lista_Nao_Editavel(Linhas)
