@@ -354,6 +354,15 @@ Public Class Campos_Ligados_Testes
         Return Caminho.Split("."c).Where(Function(P) P <> "").Aggregate(Objeto, Function(Dono, Parte) Propriedade(Dono, Parte).GetValue(Dono))
     End Function
 
+    ''' <summary>
+    ''' Picks, as the user does, the option of Lista that the combo Combo of the screen Tela shows as Texto (DisplayMemberPath):
+    ''' its value (SelectedValuePath) is written where the combo's SelectedValue binds from Dono.
+    ''' </summary>
+    Friend Shared Sub Escolher(Dono As Object, Lista As IEnumerable, Tela As String, Combo As String, Texto As String)
+        Dim Opcao = Lista.Cast(Of Object)().Single(Function(O) CStr(Ler(O, Caminho(Tela, Combo, "DisplayMemberPath"))) = Texto)
+        Escrever(Dono, Caminho(Tela, Combo, "SelectedValue"), Ler(Opcao, Caminho(Tela, Combo, "SelectedValuePath")))
+    End Sub
+
     ''' <summary>Writes Valor where the path Caminho leads from Objeto, as a binding does (converted to the member's type).</summary>
     Friend Shared Sub Escrever(Objeto As Object, Caminho As String, Valor As Object)
         Dim Partes = Caminho.Split("."c)

@@ -32,12 +32,10 @@ Public Class Hub_Entrada_Encomendas_Testes
     ''' <summary>The notice way picked in the order's list by the name it shows (SMS) is the one the order writes.</summary>
     <Fact>
     Public Sub Forma_De_Aviso_Escolhida_E_Gravada_Na_Encomenda()
-        Const Tela = "Tela_Movimento_Encomenda", Combo = "ComboBox_Forma_Aviso"
         Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
             Sub()
                 Dim Controlador As New Classe_Movimento_Encomendas
-                Dim SMS = Controlador.Tipo_Aviso.Cast(Of Object)().Single(Function(T) CStr(Campos_Ligados_Testes.Ler(T, Campos_Ligados_Testes.Caminho(Tela, Combo, "DisplayMemberPath"))) = "SMS")
-                Campos_Ligados_Testes.Escrever(Controlador, Campos_Ligados_Testes.Caminho(Tela, Combo, "SelectedValue"), Campos_Ligados_Testes.Ler(SMS, Campos_Ligados_Testes.Caminho(Tela, Combo, "SelectedValuePath")))
+                Campos_Ligados_Testes.Escolher(Controlador, Controlador.Tipo_Aviso, "Tela_Movimento_Encomenda", "ComboBox_Forma_Aviso", "SMS")
                 Controlador.Detalhe_Cli_For.Valor_Salvar = 1
                 Controlador.Linha.Ordem_Prod_Serv = 5
                 Controlador.Quantidade = 1

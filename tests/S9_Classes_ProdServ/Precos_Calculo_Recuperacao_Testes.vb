@@ -15,15 +15,11 @@ Public Class Precos_Calculo_Recuperacao_Testes
         ' The simplified calculation's lists, read as its screen shows and picks them: the table named Atacado is table 2,
         ' and the amount shown 0,50 is the one the price is rounded to (10,00 with 23 %: 12,50).
         Const Tela = "Tela_Calculo_Preco_Venda_Simplificado"
-        Dim Escolher = Sub(Dono As Object, Lista As IEnumerable, Combo As String, Texto As String)
-                           Dim Opcao = Lista.Cast(Of Object)().Single(Function(O) CStr(Campos_Ligados_Testes.Ler(O, Campos_Ligados_Testes.Caminho(Tela, Combo, "DisplayMemberPath"))) = Texto)
-                           Campos_Ligados_Testes.Escrever(Dono, Campos_Ligados_Testes.Caminho(Tela, Combo, "SelectedValue"), Campos_Ligados_Testes.Ler(Opcao, Campos_Ligados_Testes.Caminho(Tela, Combo, "SelectedValuePath")))
-                       End Sub
         Dim Calculo As New Classe_Calculo_Preco_Venda_Simplificado
-        Consultas_Traduzidas_Testes.Servidor(Sub() Escolher(Calculo, Calculo.Tabelas_Preco, "Tabelas_Destino", "Atacado"),
+        Consultas_Traduzidas_Testes.Servidor(Sub() Campos_Ligados_Testes.Escolher(Calculo, Calculo.Tabelas_Preco, Tela, "Tabelas_Destino", "Atacado"),
                                              New Dictionary(Of String, IEnumerable) From {{"Tabelas_Preco", {New S9_Classe_Dados.Tabelas_Preco With {.Ordem = 2, .Nome = "Atacado"}}}})
         Assert.Equal(2, Calculo.Controlador_Filtro.Ordem_Tabela_Preco_Destino)
-        Escolher(Calculo, Calculo.Valores_Arredondar_Tabela_Preco, "Valores_Arredondar", "0,50")
+        Campos_Ligados_Testes.Escolher(Calculo, Calculo.Valores_Arredondar_Tabela_Preco, Tela, "Valores_Arredondar", "0,50")
         Assert.Equal(12.5D, Classe_Calculo_Preco_Venda_Simplificado.Preco_Venda(10D, 23D, Calculo.Controlador_Filtro))
     End Sub
 

@@ -30,9 +30,7 @@ Public Class Comparativo_Vendas_Compras_Testes
             Sub()
                 Dim Relatorio As New Classe_Relatorio_Comparativo_Vendas_Compras
                 Dim Caminho = Function(Combo As String, Atributo As String) Campos_Ligados_Testes.Caminho(Tela, Combo, Atributo)
-                Dim Marco = CType(Campos_Ligados_Testes.Ler(Relatorio, Caminho("cboMes", "ItemsSource")), IEnumerable).Cast(Of Object)().
-                    Single(Function(M) CStr(Campos_Ligados_Testes.Ler(M, Caminho("cboMes", "DisplayMemberPath"))) = "Março")
-                Campos_Ligados_Testes.Escrever(Relatorio, Caminho("cboMes", "SelectedValue"), Campos_Ligados_Testes.Ler(Marco, Caminho("cboMes", "SelectedValuePath")))
+                Campos_Ligados_Testes.Escolher(Relatorio, CType(Campos_Ligados_Testes.Ler(Relatorio, Caminho("cboMes", "ItemsSource")), IEnumerable), Tela, "cboMes", "Março")
                 Campos_Ligados_Testes.Escrever(Relatorio, Caminho("cboAno", "SelectedValue"), Ano)
                 Relatorio.Detalhe_Filial.Desabilita_Buscas = True
                 Relatorio.Detalhe_Filial.Valor_Salvar = 3
