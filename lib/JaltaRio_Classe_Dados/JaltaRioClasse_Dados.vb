@@ -201,13 +201,22 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
     ''' <summary>
     ''' Reads the first row that meets the condition into Linha, as stored. Incluir names the related rows
     ''' read with it; Novo_Contexto reads it in a fresh context, dropping unsaved changes.
-    ''' Returns False, with no current row, when none is found.
+    ''' Returns False, with no current row, when none is found; a new row not yet written that meets the
+    ''' condition by what was typed into it (a code that finds nothing) then stays current, in its context, to be
+    ''' written under it.
     ''' </summary>
     Public Overridable Function Acha1(Condicao As Expression(Of Func(Of Entidade, Boolean)), Optional Incluir As String() = Nothing, Optional Novo_Contexto As Boolean = False) As Boolean
         Dim Situacao_Anterior = Situacao_Linha
         Situacao_Linha = Situacao_Linha.Buscando_Linha
+        Dim Nova As Entidade = If(_Linha_Nova, _Linha, Nothing)
+        Dim Contexto_Nova As Contexto = If(Nova IsNot Nothing AndAlso Not _Contexto_Externo, _Contexto_Linha, Nothing)
         Try
-            If Novo_Contexto OrElse _Linha_Nova Then Descartar_Contexto_Linha()
+            If Contexto_Nova IsNot Nothing Then
+                ' The new row keeps its context until the search is known.
+                _Contexto_Linha = Nothing
+            ElseIf Novo_Contexto OrElse _Linha_Nova Then
+                Descartar_Contexto_Linha()
+            End If
 
             Dim Consulta As IQueryable(Of Entidade) = Contexto_Linha.Set(Of Entidade)()
             If Incluir IsNot Nothing Then
@@ -220,15 +229,39 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
             Dim Encontrada = Consulta.Where(Condicao).FirstOrDefault()
             ' A row the context already kept unchanged (written since by another screen) is read again, as stored.
             If Encontrada IsNot Nothing AndAlso Guardadas.Contains(Encontrada) Then DirectCast(Contexto_Linha, IObjectContextAdapter).ObjectContext.Refresh(RefreshMode.StoreWins, Encontrada)
+            If Encontrada Is Nothing AndAlso Nova IsNot Nothing AndAlso Atende(Condicao, Nova) Then
+                Voltar_Contexto_Nova(Contexto_Nova)
+                Situacao_Linha = Situacao_Anterior
+                Return False
+            End If
+            If Contexto_Nova IsNot Nothing AndAlso Contexto_Nova IsNot _Contexto_Lista Then Contexto_Nova.Dispose()
             Linha_Nova = False
             Linha = Encontrada
             Situacao_Linha = If(Encontrada Is Nothing, Situacao_Linha.Sem_Linha, Situacao_Linha.Consultada)
             Return Encontrada IsNot Nothing
         Catch
+            Voltar_Contexto_Nova(Contexto_Nova)
             Situacao_Linha = Situacao_Anterior
             Throw
         End Try
     End Function
+
+    ''' <summary>True when the row meets the condition by what was typed into it (a blank row does not meet it).</summary>
+    Private Shared Function Atende(Condicao As Expression(Of Func(Of Entidade, Boolean)), Linha As Entidade) As Boolean
+        Try
+            Dim Teste = Condicao.Compile()
+            Return Teste(Linha) AndAlso Not Teste(New Entidade)
+        Catch
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>The new row's context, kept aside by Acha1, becomes the row context again.</summary>
+    Private Sub Voltar_Contexto_Nova(Contexto_Nova As Contexto)
+        If Contexto_Nova Is Nothing OrElse _Contexto_Linha Is Contexto_Nova Then Exit Sub
+        Descartar_Contexto_Linha()
+        _Contexto_Linha = Contexto_Nova
+    End Sub
 
     ''' <summary>
     ''' Reads the row whose key (Busca_PK) is Ordem.

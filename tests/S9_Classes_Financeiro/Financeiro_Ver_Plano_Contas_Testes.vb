@@ -25,9 +25,19 @@ Public Class Financeiro_Ver_Plano_Contas_Testes
 
     <Fact>
     Public Sub Cadastro_Basico_Do_Nivel2_Lista_As_Contas_E_Acha_O_Codigo_Digitado_Pelo_Codigo()
-        ' The code typed (3) is looked up as the code, not as the row's key.
-        Dim Sql = Consultas_Traduzidas_Testes.Comandos(Sub() Assert.False(New Classe_Plano_Contas2().Acha1(3, False)))
-        Assert.Contains(Sql, Function(C) C.Contains("WHERE N'3' = [Extent1].[Codigo]"))
+        ' The code typed (3) in a new account, its box left, is looked up as the code, not as the row's key; found nowhere,
+        ' it stays in the new account, which the save writes under it.
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                                Dim Contas As New Classe_Plano_Contas2
+                                                                Contas.Nova_Linha()
+                                                                Contas.Linha.Codigo = "3"
+                                                                Assert.False(Contas.Acha1(3, False))
+                                                                Contas.Linha.Nome = "Impostos"
+                                                                Contas.Detalhe_Plano_Contas1.Valor_Salvar = 2
+                                                                Contas.Gravar_Linha()
+                                                            End Sub)
+        Assert.Contains(Servidor.Comandos, Function(C) C.Contains("WHERE N'3' = [Extent1].[Codigo]"))
+        Assert.Equal({"3", "Impostos"}, {"Codigo", "Nome"}.Select(Function(C) Servidor.Inserida("Plano_Contas2")(C)))
 
         ' The list shows the accounts the search reads, by members they have.
         Dim Tela = Campos_Ligados_Testes.Fonte("Tela_Plano_Contas_Nivel2_Basico.xaml")
