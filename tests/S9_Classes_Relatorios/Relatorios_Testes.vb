@@ -20,6 +20,10 @@ Public Class Relatorios_Testes
 
     <Fact>
     Public Sub Conta_Nova_Do_Nivel3_E_Gravada_Com_Os_Niveis_1_E_2_Pelos_Quais_O_Plano_Agrupa()
+        Dim Linhas = New Dictionary(Of String, IEnumerable) From {
+            {"Plano_Contas2", {New Plano_Contas2 With {.Ordem = 4, .Codigo = "2", .Nome = "Despesas Fixas", .Ordem_Plano_Contas1 = 2}}},
+            {"View_Plano_Contas2", {New View_Plano_Contas2 With {.Ordem = 4, .Codigo = "2", .Nome = "Despesas Fixas"}}},
+            {"Plano_Contas1", {New Plano_Contas1 With {.Ordem = 2, .Codigo = "2", .Nome = "Despesas", .Rec_Desp = "D"}}}}
         Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
                                                                 Dim Contas As New Classe_Plano_Contas3
                                                                 Contas.Nova_Linha()
@@ -27,12 +31,21 @@ Public Class Relatorios_Testes
                                                                 Contas.Linha.Nome = "Aluguel"
                                                                 Contas.Detalhe_Plano_Contas2.Valor_Salvar = 4
                                                                 Contas.Gravar_Linha()
-                                                            End Sub, New Dictionary(Of String, IEnumerable) From {
-                                                                {"Plano_Contas2", {New Plano_Contas2 With {.Ordem = 4, .Codigo = "2", .Nome = "Despesas Fixas", .Ordem_Plano_Contas1 = 2}}},
-                                                                {"Plano_Contas1", {New Plano_Contas1 With {.Ordem = 2, .Codigo = "2", .Nome = "Despesas", .Rec_Desp = "D"}}}})
+                                                            End Sub, Linhas)
         Dim Gravada = Servidor.Inserida("Plano_Contas3")
         Assert.Equal({"2", "Despesas", "2", "Despesas Fixas", "D"},
                      {"Codigo_Plano_Contas1", "Nome_Plano_Contas1", "Codigo_Plano_Contas2", "Nome_Plano_Contas2", "Rec_Desp"}.Select(Function(C) Gravada(C)))
+
+        ' The level 2 code typed in its box on the basic register (the row's Codigo_Plano_Contas2) is the account written.
+        Gravada = Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                           Dim Contas As New Classe_Plano_Contas3
+                                                           Contas.Nova_Linha()
+                                                           Contas.Linha.Codigo = "300"
+                                                           Contas.Linha.Nome = "Telefone"
+                                                           Contas.Linha.Codigo_Plano_Contas2 = "2"
+                                                           Contas.Gravar_Linha()
+                                                       End Sub, Linhas).Inserida("Plano_Contas3")
+        Assert.Equal({4, "Despesas Fixas", "D"}, {"Ordem_Plano_Contas2", "Nome_Plano_Contas2", "Rec_Desp"}.Select(Function(C) Gravada(C)))
     End Sub
 
     Private Class Linha_Valor

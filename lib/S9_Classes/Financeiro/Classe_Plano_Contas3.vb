@@ -37,10 +37,20 @@ Public Class Classe_Plano_Contas3
             Return MyBase.Linha
         End Get
         Set(value As Plano_Contas3)
+            If MyBase.Linha IsNot Nothing Then RemoveHandler MyBase.Linha.PropertyChanged, AddressOf Linha_Alterada
             MyBase.Linha = value
             Detalhe_Plano_Contas2.Valor_Salvar = If(value Is Nothing, 0, value.Ordem_Plano_Contas2)
+            If value IsNot Nothing Then AddHandler value.PropertyChanged, AddressOf Linha_Alterada
         End Set
     End Property
+
+    ''' <summary>A level 2 code typed in the row (the basic register's box) is the account chosen, as one picked: its name shows.</summary>
+    Private Sub Linha_Alterada(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs)
+        If e.PropertyName <> "Codigo_Plano_Contas2" Then Exit Sub
+        Dim Conta = DirectCast(sender, Plano_Contas3)
+        Detalhe_Plano_Contas2.Valor_Chave = Conta.Codigo_Plano_Contas2
+        Conta.Nome_Plano_Contas2 = Convert.ToString(Detalhe_Plano_Contas2.Valor_Detalhe)
+    End Sub
 
     ''' <summary>
     ''' Writes the row with the level 2 account chosen in Detalhe_Plano_Contas2, the codes and names of that account and of
