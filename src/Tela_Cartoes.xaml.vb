@@ -572,7 +572,7 @@ Public Class Tela_Cartoes
         ' Acha1 runs on a worker thread, and anything that touches the UI is sent back through the
         ' Dispatcher. Because this is an Async Sub, callers continue before the record has loaded.
         Await Task.Run(Sub()
-                           If Not Tela_Busca.Controlador.Acha1(Valor_Localizar, Volta_Primeira_Aba) Then
+                           If Not Tela_Busca.Controlador.Acha1(Valor_Localizar, Volta_Primeira_Aba, Usar_Ordem) Then
                                Dispatcher.BeginInvoke(Sub()
                                                           ' Only a plain lookup (Procura_Codigo = 0) creates a
                                                           ' new row and shows "not found". A lookup that
