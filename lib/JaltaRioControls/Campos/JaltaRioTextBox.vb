@@ -25,6 +25,7 @@ Public Class JaltaRioTextBox
     Private _Lupa As ButtonBase
     Private _Proximo_Codigo As ButtonBase
     Private _Texto_Ao_Focar As String
+    Private _Texto_Pelo_Binding As Boolean
 
 #Region "Eventos"
 
@@ -256,6 +257,14 @@ Public Class JaltaRioTextBox
         If BindingOperations.IsDataBound(Me, TextoProperty) AndAlso Not BindingOperations.IsDataBound(Me, TextProperty) Then
             SetBinding(TextProperty, New Binding("Texto") With {.Source = Me, .Mode = BindingMode.TwoWay})
         End If
+        ' The binding given as the field's Binding is its text's: the screen can push the text typed (UpdateSource of the
+        ' text's binding), and it goes back when the field loses the focus, whatever its trigger.
+        Dim Ligacao_Binding = BindingOperations.GetBindingBase(Me, BindingProperty)
+        If Ligacao_Binding IsNot Nothing AndAlso Not BindingOperations.IsDataBound(Me, TextProperty) Then
+            BindingOperations.ClearBinding(Me, BindingProperty)
+            SetBinding(TextProperty, Ligacao_Binding)
+            _Texto_Pelo_Binding = True
+        End If
     End Sub
 
     ''' <summary>The property in which the field shows and edits its Value: the text.</summary>
@@ -354,6 +363,7 @@ Public Class JaltaRioTextBox
         End If
         If TypeOf Tipo Is Editores.Editor_Int32 Then Text = CType(Tipo, Editores.Editor_Int32).Formatar(Text)
         If BindingOperations.GetBindingExpression(Me, BindingProperty) IsNot Nothing AndAlso Convert.ToString(Binding) <> Text Then SetCurrentValue(BindingProperty, If(Text = "", Nothing, Text))
+        If _Texto_Pelo_Binding Then GetBindingExpression(TextProperty)?.UpdateSource()
         If (Campo_Obrigatorio OrElse Requerido) AndAlso String.IsNullOrWhiteSpace(Text) AndAlso Mensagem_Erro = "" Then
             Mensagem_Erro = Regras_Validacao.Mensagem_Campo_Obrigatorio(Titulo)
         End If
