@@ -65,6 +65,7 @@ Public Class Tela_Plano_Contas_Nivel3
         _Tela_Busca = Tela_Pai
 
         _Controlador = _Tela_Busca.Controlador
+        Me.DataContext = _Controlador
         Me.Busca_Lateral.DataContext = _Controlador
 
         _DChecker = New S9_DirtyChecker.DirtyChecker
