@@ -83,6 +83,31 @@ Public Class Movimento_Entrada_Importacao_XML_Testes
         Assert.Equal({63.6D, 11.45D, 42.4D, 7.63D}, {Tres.Linha_Banco_Dados.ICMS_Normal_Base, Tres.Linha_Banco_Dados.ICMS_Normal_Valor, Dois.Linha_Banco_Dados.ICMS_Normal_Base, Dois.Linha_Banco_Dados.ICMS_Normal_Valor})
     End Sub
 
+    ''' <summary>
+    ''' The note imported into a purchase (its file read, Realiza_Importacao) gives its product the registered CFOP of entry
+    ''' (1102 for the note's 5102): its key, code and name, as the tax check's magnifier does, so that check's F2 finds it.
+    ''' </summary>
+    <Fact>
+    Public Sub Item_Importado_Toma_O_CFOP_De_Entrada_Cadastrado()
+        Dim Arquivo = Path.GetTempFileName()
+        File.WriteAllText(Arquivo, Nota)
+        Dim Compra As Classe_Movimento_Entrada_Tela_Entrada = Nothing
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Compra = New Classe_Movimento_Entrada_Tela_Entrada
+                Compra.Nova_Linha()
+                Compra.Controlador_Importacao_XML.Caminho_Arquivo = Arquivo
+                Compra.Controlador_Importacao_XML.Carregar_Arquivo_XML()
+                Compra.Controlador_Importacao_XML.Realiza_Importacao()
+            End Sub, New Dictionary(Of String, IEnumerable) From {
+                {"Prod_Serv", {New S9_Classe_Dados.Prod_Serv With {.Ordem = 5, .Codigo = "A1", .Nome = "Caneta", .Tipo = "P"}}},
+                {"CFOP", {New S9_Classe_Dados.CFOP With {.Ordem = 7, .Codigo = "1102", .Nome = "Compra para comercialização"}}}})
+        File.Delete(Arquivo)
+        With Compra.Controlador_Itens.Lista_Produtos_Sem_Excluidos.Single().Linha_Banco_Dados
+            Assert.Equal({"7", "1102", "Compra para comercialização"}, {CStr(.Ordem_CFOP_Prod_NF), .Codigo_CFOP_Prod_NF, .Nome_CFOP_Prod_NF})
+        End With
+    End Sub
+
     <Fact>
     Public Sub Regras_De_CFOP_Casas_E_Regime_Do_ICMS()
         Assert.Equal("1102", Classe_Importacao_XML.CFOP_Entrada("5102"))

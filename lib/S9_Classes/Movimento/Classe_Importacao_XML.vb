@@ -308,6 +308,12 @@ Public Class Classe_Importacao_XML
         If Nota.emit IsNot Nothing Then Movimento.CRT = Nota.emit.CRT
 
         Dim Importar_ICMS = CInt(Controlador_Configuracoes.CONSIDERAR_ICMS) <> CInt(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Movimento.Importar_XML_ICMS.Nao_Importar_Impostos_ICMS_do_XML))
+        ' The registered CFOPs by code: each item takes that of its CFOP of entry (its key, code and name), as the tax check's
+        ' magnifier gives it; one not registered (listed by Verifica_CFOP_Produtos) is left to be picked there.
+        Dim CFOPs As ILookup(Of String, CFOP)
+        Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+            CFOPs = Contexto.Set(Of CFOP)().AsNoTracking().Where(Function(C) Not C.Inativo).ToList().ToLookup(Function(C) C.Codigo)
+        End Using
         Controlador_Movimento.Importando_XML = True
         For Each Linha In Lista_Produtos_Enviados_Encontrados
             Atualiza_Quantidade_Multiplicado_Caixas_Com(Linha)
@@ -315,6 +321,12 @@ Public Class Classe_Importacao_XML
             Dim Itens = Itens_Da_Linha(Linha)
             For i = 0 To Itens.Count - 1
                 Preencher_Item(Itens(i), Linha.Item_XML, Quantidade_Total, Importar_ICMS, Itens.Take(i))
+                Dim Registrado = CFOPs(Itens(i).Linha_Banco_Dados.CFOP_NF).FirstOrDefault()
+                If Registrado IsNot Nothing Then
+                    With Itens(i).Linha_Banco_Dados
+                        .Ordem_CFOP_Prod_NF = Registrado.Ordem : .Codigo_CFOP_Prod_NF = Registrado.Codigo : .Nome_CFOP_Prod_NF = Registrado.Nome
+                    End With
+                End If
                 Controlador_Movimento.Adiciona_Prod_Serv(Itens(i))
             Next
         Next
