@@ -17,7 +17,7 @@ Public Class Filtros_Movimento_Testes
 
     <Fact>
     Public Sub Busca_Aplica_Produto_Documento_Fiscal_E_Pedido_De_Compra_Escolhidos()
-        Dim Movimentos = {1, 2, 3}.Select(Function(O) New View_Movimento_Pesquisa With {.Ordem_Movimento = O, .Tipo = If(O = 2, "1", "11")}).ToList().AsQueryable()
+        Dim Movimentos = {1, 2, 3}.Select(Function(O) New View_Movimento_Pesquisa With {.Ordem_Movimento = O, .Entrada_Saida = "E", .Tipo = If(O = 2, "1", "11")}).ToList().AsQueryable()
         Dim Itens = {New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 7, .Ordem_Cor = 2},
                      New View_Movimento_Prod_Serv With {.Ordem_Movimento = 2, .Ordem_Prod_Serv = 7, .Ordem_Cor = 3},
                      New View_Movimento_Prod_Serv With {.Ordem_Movimento = 3, .Ordem_Prod_Serv = 7, .Linha_Excluida = True}}.AsQueryable()
@@ -41,6 +41,14 @@ Public Class Filtros_Movimento_Testes
         Dim Pedidos = Filtro()
         Pedidos.Tipo_Operacao_Pedido_Compra = True
         Assert.Equal({2}, Ordens(Pedidos))
+
+        ' The exchange's sale search turns on every Tipo_Operacao_ filter, the purchase orders' too: its sales are listed.
+        Dim Troca = Filtro()
+        For Each P In Troca.GetType().GetProperties().Where(Function(X) X.Name.StartsWith("Tipo_Operacao") AndAlso X.PropertyType Is GetType(Boolean))
+            P.SetValue(Troca, True)
+        Next
+        Dim Vendas = {New View_Movimento_Pesquisa With {.Ordem_Movimento = 4, .Entrada_Saida = "S", .Tipo = "VND"}}.AsQueryable()
+        Assert.Equal({4}, Troca.Filtrar(Vendas, "").Select(Function(M) M.Ordem_Movimento))
     End Sub
 
 End Class

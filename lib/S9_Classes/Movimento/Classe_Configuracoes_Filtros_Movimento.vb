@@ -146,9 +146,11 @@ Public Class Classe_Configuracoes_Filtros_Movimento
             Dim Modelos = If(Somente_Nota_Ao_Consumidor, {Classe_Movimento_Documentos_Fiscais.Modelo_Nota_Consumidor}, {"55", "65", Classe_Movimento_Documentos_Fiscais.Modelo_Cupom_Fiscal}).ToList()
             Consulta = Consulta.Where(Function(M) Documentos.Any(Function(D) D.Ordem_Movimento = M.Ordem_Movimento AndAlso Modelos.Contains(D.Modelo)))
         End If
+        ' Purchase orders are entries: an exit search (the exchange's, which turns every Tipo_Operacao_ filter on) keeps its exits.
         If Tipo_Operacao_Pedido_Compra Then
             Dim Pedido_Compra = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Entrada.Pedido_Compra))
-            Consulta = Consulta.Where(Function(M) M.Tipo = Pedido_Compra)
+            Dim Entrada = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada))
+            Consulta = Consulta.Where(Function(M) M.Tipo = Pedido_Compra OrElse M.Entrada_Saida <> Entrada)
         End If
         Dim Excluidos As New List(Of String)
         Dim Incluidos As New List(Of String)
