@@ -473,7 +473,8 @@ Public Class Movimento_Saida_Testes
     ''' The delivery panel of a sale of P1 2 × 10,00 and P2 1 × 25,00 (a service beside them counts no unit) with 12 kg typed: the
     ''' weight is the sale's Peso_Final, and the freights with prices for SP are listed with their values for it, in São Paulo (the
     ''' capital) the own fleet per item 14,00, the carrier per parcel 12,00 with its customer/supplier register, the per-weight one
-    ''' 28,00 (10–50 kg); in Campinas 21,00, 18,00, 28,00; one with prices for RJ only is not listed.
+    ''' 28,00 (10–50 kg); in Campinas 21,00, 18,00, 28,00; one with prices for RJ only is not listed, nor the carrier in MG, whose
+    ''' row the carrier register wrote with no prices. The state typed in the panel's UF box announces the list again.
     ''' </summary>
     <Fact>
     Public Sub Entrega_Lista_Os_Fretes_Do_Estado_Com_Os_Valores_Da_Venda_E_O_Peso_Vai_A_Venda()
@@ -492,6 +493,10 @@ Public Class Movimento_Saida_Testes
                 Venda.Controlador_Movimento_Entrega.Peso = 12D
             End Sub)
         Assert.Equal(12D, Venda.Linha.Peso_Final)
+        Dim Avisos As New List(Of String)
+        AddHandler Venda.Controlador_Movimento_Entrega.PropertyChanged, Sub(S, E) Avisos.Add(E.PropertyName)
+        Campos_Ligados_Testes.Escrever(Venda.Controlador_Movimento_Entrega, Campos_Ligados_Testes.Caminho("UC_Endereco_Entrega", "Estado", "SelectedItem"), "MG")
+        Assert.Contains("Linhas_Frete", Avisos)
 
         Dim Estado = Function(Tipo As String, Uf As String)
                          Return New Frete_Estado With {.Estado = Uf, .Capital = "São Paulo", .Tipo_Calculo = Tipo, .Capital_Item_Primeiro = 10D, .Capital_Item_Adicional = 2D,
@@ -501,7 +506,7 @@ Public Class Movimento_Saida_Testes
         Por_Peso.Frete_Peso.Add(New Frete_Peso With {.Peso_Inicial = 0D, .Peso_Final = 10D, .Valor_Primeiro = 8D, .Valor_Adicional = 1D})
         Por_Peso.Frete_Peso.Add(New Frete_Peso With {.Peso_Inicial = 10D, .Peso_Final = 50D, .Valor_Primeiro = 20D, .Valor_Adicional = 4D})
         Dim Fretes = {New Frete With {.Ordem = 1, .Codigo = "FP", .Nome = "Frota própria", .Tipo_Transporte = "P", .Frete_Estado = {Estado("I", "SP")}},
-                      New Frete With {.Ordem = 2, .Codigo = "FT", .Nome = "Transportadora T1", .Tipo_Transporte = "T", .Frete_Estado = {Estado("E", "SP")}},
+                      New Frete With {.Ordem = 2, .Codigo = "FT", .Nome = "Transportadora T1", .Tipo_Transporte = "T", .Frete_Estado = {Estado("E", "SP"), New Frete_Estado With {.Estado = "MG", .Tipo_Calculo = "I"}}},
                       New Frete With {.Ordem = 3, .Codigo = "FW", .Nome = "Frota por peso", .Tipo_Transporte = "P", .Frete_Estado = {Por_Peso}},
                       New Frete With {.Ordem = 4, .Codigo = "FR", .Nome = "Frota do Rio", .Tipo_Transporte = "P", .Frete_Estado = {Estado("E", "RJ")}}}
         Dim Entrega = Venda.Controlador_Movimento_Entrega
@@ -512,6 +517,7 @@ Public Class Movimento_Saida_Testes
             Assert.Equal(If(Cidade = "Campinas", {28D, 21D, 18D}, {28D, 14D, 12D}), Linhas.Select(Function(L) L.Valor_Frete))
             Assert.Equal({0, 0, 40}, Linhas.Select(Function(L) L.Ordem_Frete))
         Next
+        Assert.Empty(Classe_Movimento_Entrega.Montar_Linhas_Frete(Fretes, {}, "MG", "Belo Horizonte", Entrega.Quantidade_Itens, Entrega.Peso))
     End Sub
 
 End Class

@@ -123,7 +123,8 @@ Public Class Classe_Movimento_Entrega
     ''' <summary>
     ''' The rows of the freights with prices for the state, by name: the capital's prices when the city is the state's Capital,
     ''' else the interior's; per item ("I") the first unit and each further one, per parcel ("E") the parcel's value, per weight
-    ''' ("P") the first unit and each further one of the weight's range (a weight no range holds gives no row). A carrier's row
+    ''' ("P") the first unit and each further one of the weight's range (a weight no range holds gives no row, as does a state
+    ''' whose row holds no price for its calculation: the carrier register writes a row for every state). A carrier's row
     ''' has its customer/supplier register (Frete_Transportadora.Ordem_Cli_For) in Ordem_Frete.
     ''' </summary>
     Public Shared Function Montar_Linhas_Frete(Fretes As IEnumerable(Of Frete), Transportadoras As IEnumerable(Of Frete_Transportadora), Estado As String,
@@ -137,8 +138,10 @@ Public Class Classe_Movimento_Entrega
             Dim Valor As Decimal
             Select Case E.Tipo_Calculo
                 Case Classe_Frete_Relatorio.Por_Item
+                    If {E.Capital_Item_Primeiro, E.Capital_Item_Adicional, E.Interior_Item_Primeiro, E.Interior_Item_Adicional}.All(Function(V) V = 0) Then Continue For
                     Valor = If(Capital, E.Capital_Item_Primeiro + Adicionais * E.Capital_Item_Adicional, E.Interior_Item_Primeiro + Adicionais * E.Interior_Item_Adicional)
                 Case Classe_Frete_Relatorio.Por_Encomenda
+                    If E.Capital_Encomenda = 0 AndAlso E.Interior_Encomenda = 0 Then Continue For
                     Valor = If(Capital, E.Capital_Encomenda, E.Interior_Encomenda)
                 Case Else
                     Dim Faixa = E.Frete_Peso.OrderBy(Function(X) X.Peso_Inicial).FirstOrDefault(Function(X) Peso >= X.Peso_Inicial AndAlso Peso <= X.Peso_Final)
@@ -151,6 +154,22 @@ Public Class Classe_Movimento_Entrega
         Next
         Return Linhas
     End Function
+
+    ''' <summary>The delivery's row; the state and city typed in it or found by CEP change the freight list (Linhas_Frete).</summary>
+    Public Overrides Property Linha As Movimento_Entrega
+        Get
+            Return MyBase.Linha
+        End Get
+        Set(value As Movimento_Entrega)
+            If MyBase.Linha IsNot Nothing Then RemoveHandler MyBase.Linha.PropertyChanged, AddressOf Linha_PropertyChanged
+            MyBase.Linha = value
+            If value IsNot Nothing Then AddHandler value.PropertyChanged, AddressOf Linha_PropertyChanged
+        End Set
+    End Property
+
+    Private Sub Linha_PropertyChanged(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs)
+        If e.PropertyName = "Estado" OrElse e.PropertyName = "Cidade" Then Envia_Propriedade_Alterada("Linhas_Frete")
+    End Sub
 
     ''' <summary>
     ''' The freight list follows the address (Linha), the weight and the items (announced by the screen as Quantidade_Itens,
