@@ -263,7 +263,7 @@ Public Class UC_Busca_Encomendas
             ' An empty or "0" code means no product filter, so no query runs.
             If TextBox_Produto_Codigo.Text.Trim.Length = 0 OrElse TextBox_Produto_Codigo.Text = "0" Then Exit Sub
 
-            Tela_Pai.Controlador_Encomendas.Consulta_Produto(TextBox_Produto_Codigo.Text)
+            Tela_Pai.Controlador_Encomendas.Consulta_Produto_Busca(TextBox_Produto_Codigo.Text)
 
         Catch ex As Validacao.Campo_Incorreto
             ' After an error, focus goes to the search button by default. Only an error on the

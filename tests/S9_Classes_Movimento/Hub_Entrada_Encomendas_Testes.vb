@@ -29,6 +29,28 @@ Public Class Hub_Entrada_Encomendas_Testes
             End Sub, New Dictionary(Of String, IEnumerable) From {{"Encomendas", Gravadas}})
     End Sub
 
+    ''' <summary>
+    ''' The product code typed in the orders' search (P2, its box's binding then its LostFocus) filters the search by P2's key,
+    ''' shows P2's name there, and leaves the order on the screen (of P1) as it was.
+    ''' </summary>
+    <Fact>
+    Public Sub Produto_Digitado_Na_Busca_Filtra_A_Busca_E_Nao_A_Encomenda()
+        Const Painel = "Uc_Busca_Encomenda"
+        Dim Controlador As Classe_Movimento_Encomendas = Nothing
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Controlador = New Classe_Movimento_Encomendas
+                Controlador.Linha.Ordem_Prod_Serv = 5
+                Campos_Ligados_Testes.Escrever(Controlador, Campos_Ligados_Testes.Caminho(Painel, "TextBox_Produto_Codigo", "Text"), "P2")
+                Controlador.Consulta_Produto_Busca("P2")
+                Controlador.Executa_Pesquisa()
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Prod_Serv", {New Prod_Serv With {.Ordem = 6, .Codigo = "P2", .Nome = "Produto Dois", .Tipo = "P"}}}})
+        Dim Busca = Servidor.Comandos.FindLastIndex(Function(C) C.Contains("FROM [dbo].[Encomendas]"))
+        Assert.Contains(6, Servidor.Valores(Busca).Values)
+        Assert.Equal("Produto Dois", Campos_Ligados_Testes.Ler(Controlador, Campos_Ligados_Testes.Caminho(Painel, "TextBox_Produto_Nome", "Text")))
+        Assert.Equal(5, Controlador.Linha.Ordem_Prod_Serv)
+    End Sub
+
     ''' <summary>The notice way picked in the order's list by the name it shows (SMS) is the one the order writes.</summary>
     <Fact>
     Public Sub Forma_De_Aviso_Escolhida_E_Gravada_Na_Encomenda()

@@ -256,6 +256,11 @@ Public Class Classe_Movimento_Encomendas
             Return _Codigo_Produto_Busca
         End Get
         Set(value As String)
+            ' Another code (or none) drops the product found for the one before.
+            If value <> _Codigo_Produto_Busca Then
+                Ordem_Produto_Busca = 0 : Ordem_Cor_Busca = 0 : Ordem_Tamanho_Busca = 0
+                Nome_Produto_Busca = ""
+            End If
             _Codigo_Produto_Busca = value
             Envia_Propriedade_Alterada()
         End Set
@@ -337,6 +342,21 @@ Public Class Classe_Movimento_Encomendas
         Codigo_Produto = Codigo
         Nome_Produto = Produto.Nome
         Envia_Propriedade_Alterada("Lista_Fornecedores_Nome")
+    End Sub
+
+    ''' <summary>
+    ''' The search's product of the code typed in its panel, found as Consulta_Produto finds it (an unknown code raises
+    ''' Campo_Incorreto on "Produto"): its key, colour, size and name go to the search's filters (*_Produto_Busca); the order
+    ''' on the screen stays as it is.
+    ''' </summary>
+    Public Sub Consulta_Produto_Busca(Codigo As String)
+        Dim Produto = Funcoes_Util_Dados.Encontra_Produto(Codigo)
+        If Not Produto.Existe Then Throw New Campo_Incorreto("Produto", "Produto '" & Codigo & "' não encontrado.")
+        Codigo_Produto_Busca = Codigo
+        Ordem_Produto_Busca = Produto.Ordem
+        Ordem_Cor_Busca = Produto.Ordem_Cor
+        Ordem_Tamanho_Busca = Produto.Ordem_Tamanho
+        Nome_Produto_Busca = Produto.Nome
     End Sub
 
     ''' <summary>Branch, customer, product, quantity and date are required (Campo_Obrigatorio_Branco names the field).</summary>
