@@ -329,6 +329,7 @@ Partial Public Class Tela_Anotacoes
         Mostra_Seguranca()
 
         Controlador.Pesquisa_Codigo(Ordem_Anotacao)
+        UC_Permissoes.Controlador_Escritorio_Seguranca.Forcar_Carregamento(Ordem_Anotacao)
 
         'Retira o foco dos campos para não tentar validar
         B_Voltar.Focus()

@@ -49,6 +49,7 @@ Partial Public Class UC_Permissoes(Of Tipo_Detalhe_Grupo As {Class, New, INotify
         ' Either way it replaces the instance created by the property initializer.
         If Controlador_Seguranca Is Nothing Then Controlador_Seguranca = New Classe_Escritorio_Seguranca(Of Tipo_Detalhe_Grupo, Tipo_Detalhe_Funcionario)
         Controlador_Escritorio_Seguranca = Controlador_Seguranca
+        Liga_ItemsSource_Listas()
         _Container = Container
         _Container_Desabilitar = Container_Desabilitar
 
