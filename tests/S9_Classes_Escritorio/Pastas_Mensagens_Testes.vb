@@ -43,4 +43,19 @@ Public Class Pastas_Mensagens_Testes
         Assert.Equal("Bancos", DirectCast(CObj(Minhas.Itens(1)), S9_Classe_Dados.Funcionarios_Pastas_Mensagens).Nome)
     End Sub
 
+    ''' <summary>The office screen opened (its first search) shows the tree of the user's folders, as its other searches do.</summary>
+    <Fact>
+    Public Sub Tela_Do_Escritorio_Aberta_Mostra_A_Arvore_Das_Pastas()
+        Dim Mensagens As Classe_Mensagens = Nothing
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Mensagens = New Classe_Mensagens
+                Mensagens.Executa_Consultas_Iniciais()
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Funcionarios_Pastas_Mensagens", {New S9_Classe_Dados.Funcionarios_Pastas_Mensagens With {.Ordem_Funcionario = 2, .Nome = "Clientes"}}}})
+
+        Dim Arvore = Mensagens.Estrutura_Escritorio_Mensagens.Itens
+        Assert.Equal({"Meu E-mail", "A enviar", "Enviadas", "Rascunhos", "Lixeira", "Minhas Pastas"}, Arvore.Select(Function(P) P.Pasta))
+        Assert.Equal({"Clientes"}, Arvore.Last().Itens.Select(Function(P) P.Pasta))
+    End Sub
+
 End Class

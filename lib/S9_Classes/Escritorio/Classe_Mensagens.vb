@@ -176,11 +176,12 @@ Public Class Classe_Mensagens
         End Set
     End Property
 
-    ''' <summary>Lists the messages of the employee's copies in the folder (the first search of the screen: his inbox), at the page asked.</summary>
+    ''' <summary>Lists the messages of the employee's copies in the folder (the first search of the screen: his inbox), at the page asked, and builds the folders tree.</summary>
     Public Sub Executa_Consultas_Iniciais()
         _Ordem_Funcionario_Pesquisa = Ordem_Usuario_Atual()
         Executa_Pesquisa(Monta_Query_Pro(Contexto_Lista), Pagina)
         Preparar_Lista()
+        Monta_Estrutura_Pastas()
     End Sub
 
     Public Function Pesquisar_Mensagens_Pasta_Selecionada(Ordem_Funcionario As Integer, Pasta As String, Acrescentar As Boolean) As Task
