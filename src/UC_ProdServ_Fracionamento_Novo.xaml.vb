@@ -268,6 +268,9 @@ Public Class UC_ProdServ_Fracionamento_Novo
         End If
         Inicializado = True
 
+        ' The quantity and name boxes edit the fractioning row of the parent's product controller.
+        DataContext = Tela_Pai.Controlador_Produtos
+
         DChecker.Container = Tela_em_Si
         DChecker.Start()
     End Sub

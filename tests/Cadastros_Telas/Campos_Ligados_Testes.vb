@@ -34,7 +34,7 @@ Public Class Campos_Ligados_Testes
     ''' own DataContext (outside templates, columns and styles) names members of the controller the code-behind gives it
     ''' (by ElementName on the root, through the root's path to it): the vale settlement, a holiday, the installments and
     ''' payment cheques panels, the to-do, the NFS-e batch, the settings panels, the e-mail layouts, the referenced documents,
-    ''' the initial stock, the stock count, the price table's payment plan, the export details, the quick product search, the
+    ''' the initial stock, a product's new fraction, the stock count, the price table's payment plan, the export details, the quick product search, the
     ''' agenda's contacts, the serial count, the documents summary, an employee's history, the NF-e query's key, the exit
     ''' settings' default note model and presence, the employees to group or copy appointments to, the entry settings'
     ''' defaults, a sale's export information, a complementary note's other values, the grouped and pending collection
@@ -64,6 +64,7 @@ Public Class Campos_Ligados_Testes
         Ligados("Tela_Rel_Encomendas", GetType(Classe_Encomendas_Relatorio), "", "cboLayout")
         Ligados("UC_Movimento_Documentos_Fiscais_Referenciadas", GetType(Classe_Movimento), "", "Combo_Tipo_Documento", "Combo_Modelo", "Num_ECF", "Fornecedor_Codigo")
         Ligados("UC_ProdServ_Estoque_Inicial", GetType(Classe_ProdServ), "", "Estoque", "Lote", "Serie", "Data_Fabricacao", "Data_Validade")
+        Ligados("UC_ProdServ_Fracionamento_Novo", GetType(Classe_ProdServ), "", "TextBox_Qtde_Produto", "TextBox_Nome_Produto")
         Ligados("UC_Contagem_Teclado", GetType(Classe_Contagem_Estoque), "", "Qtde", "Lote", "Serie", "Data_Validade", "Data_Fabricacao")
         Ligados("UC_Configura_Preco_Plano_Pagamento", GetType(Classe_Tabelas_Preco), "", "Parcela", "Tipo_Intervalo", "Qtde", "Perc_Total")
         Ligados("UC_Adicionar_Detalhe_Exportacao", GetType(Movimento_Item), "", "Text_Drawback", "Text_Numero_RE", "Text_Chave_da_NFe", "Text_Quantidade")
