@@ -12,8 +12,10 @@ Imports S9_Utilitarios_Dados
 Public Class Classe_Centro_Custo_Departamento
     Inherits S9Classe_Dados(Of View_Centro_Custo_Departamento)
 
+    ''' <summary>The department chosen is the share's (Linha.Ordem_Departamento) at once: the screen finds by it the share the department already has.</summary>
     Public Sub New()
         MyBase.New(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+        AddHandler Detalhe_Departamento.Valor_SalvarChanged, Sub() If Linha IsNot Nothing Then Linha.Ordem_Departamento = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Departamento)
     End Sub
 
     ''' <summary>Reads the departments of cost centre Ordem_Centro_Custo (none for a centre not written yet).</summary>
