@@ -21,6 +21,20 @@ Public Class Meta_Vendas_Testes
             End Sub)
     End Sub
 
+    ''' <summary>The employee goal of 502, opened, with a code typed that finds nobody (999) is refused on "Funcionário" and not written.</summary>
+    <Fact>
+    Public Sub Meta_Do_Funcionario_Com_Codigo_Que_Nao_Existe_E_Recusada()
+        Dim Gravacao = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Metas As New Classe_Meta_Funcionarios
+                Metas.Acha1(Function(M) M.Ordem = 7)
+                Metas.Detalhe_Funcionario.Valor_Chave = "999"
+                Assert.Equal("Funcionário", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Metas.Gravar_Linha()).Nome_Campo)
+            End Sub, New Dictionary(Of String, IEnumerable) From {
+                {"View_Meta_Funcionarios", {New S9_Classe_Dados.View_Meta_Funcionarios With {.Ordem = 7, .Ordem_Meta = 1, .Ordem_Funcionario = 3, .Codigo = "502", .Meta = 1000D}}}})
+        Assert.DoesNotContain(Gravacao.Comandos, Function(C) C.StartsWith("UPDATE"))
+    End Sub
+
     <Fact>
     Public Sub Reajuste_das_metas_aumenta_ou_diminui_pelo_percentual_e_exige_tipo_e_percentual()
         Dim Editar As New Classe_Meta_Vendas_Editar With {.Tipo_Alteracao = Classe_Meta_Vendas_Editar.Aumentar, .Valor_Alteracao = 10}

@@ -46,7 +46,6 @@ Public Class Classe_Meta_Funcionarios
     ''' </summary>
     Public Overrides Sub Gravar_Linha()
         Dim Ordem_Funcionario = CInt(If(Detalhe_Funcionario.Valor_Salvar, 0))
-        If Ordem_Funcionario = 0 Then Ordem_Funcionario = Linha.Ordem_Funcionario
         If Ordem_Funcionario = 0 Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Funcionário")
         If Linha.Meta <= 0 Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Incorreto("Meta", "A meta deve ser maior que zero.")
 
@@ -63,6 +62,17 @@ Public Class Classe_Meta_Funcionarios
         If Detalhe_Funcionario.Valor_Detalhe IsNot Nothing Then Linha.Apelido = CStr(Detalhe_Funcionario.Valor_Detalhe)
         MyBase.Gravar_Linha()
     End Sub
+
+    ''' <summary>
+    ''' Reads the employee goal found with its employee (Carregar_Funcionario). The screen looks up the goal the employee
+    ''' typed already has: when there is none, the goal being edited stays.
+    ''' </summary>
+    Public Overrides Function Acha1(Condicao As Linq.Expressions.Expression(Of Func(Of View_Meta_Funcionarios, Boolean)), Optional Incluir As String() = Nothing, Optional Novo_Contexto As Boolean = False) As Boolean
+        If Linha IsNot Nothing AndAlso Not Contexto_Linha.Set(Of View_Meta_Funcionarios)().Any(Condicao) Then Return False
+        If Not MyBase.Acha1(Condicao, Incluir, Novo_Contexto) Then Return False
+        Carregar_Funcionario()
+        Return True
+    End Function
 
     ''' <summary>Reads the employee goal's employee into Detalhe_Funcionario.</summary>
     Public Sub Carregar_Funcionario()
