@@ -28,23 +28,28 @@ Public Class ProdServ_Abas_Testes
         Assert.Equal("Quantidade", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Classe_ProdServ_Fracionamento.Validar(Fracionamento)).Nome_Campo)
     End Sub
 
-    ''' <summary>The prices tab's grid (View_Prod_Serv_Altera_Precos) gets, on its refresh, a row per price table with the current branch and its costs.</summary>
+    ''' <summary>
+    ''' The prices tab's grid (View_Prod_Serv_Altera_Precos, read again when announced) gets, on its refresh, a row per price
+    ''' table with the current branch and its costs; another product read (P2) takes those rows away until its own refresh.
+    ''' </summary>
     <Fact>
     Public Sub Aba_de_precos_lista_uma_linha_por_tabela_com_a_filial_e_os_custos()
         Dim Linhas As IEnumerable = Nothing
-        Dim Avisos As New List(Of String)
+        Dim Grade As IEnumerable = Nothing
         Consultas_Traduzidas_Testes.Servidor(Sub()
                                                  Dim Cadastro As New Classe_ProdServ
-                                                 AddHandler Cadastro.PropertyChanged, Sub(S, E) Avisos.Add(E.PropertyName)
+                                                 AddHandler Cadastro.PropertyChanged, Sub(S, E) If E.PropertyName = "View_Prod_Serv_Altera_Precos" Then Grade = CObj(Cadastro).View_Prod_Serv_Altera_Precos
                                                  Cadastro.Controlador_Precos.Pesquisar(True)
-                                                 Linhas = CObj(Cadastro).View_Prod_Serv_Altera_Precos
+                                                 Linhas = Grade
+                                                 Cadastro.Acha1("P2", False)
                                              End Sub, New Dictionary(Of String, IEnumerable) From {
+                                                 {"Prod_Serv", {New Prod_Serv With {.Ordem = 5, .Codigo = "P2", .Nome = "Produto 2"}}},
                                                  {"Tabelas_Preco", {New Tabelas_Preco With {.Ordem = 1, .Nome = "Varejo"}, New Tabelas_Preco With {.Ordem = 2, .Nome = "Atacado"}}},
                                                  {"Prod_Serv_Precos", {New Prod_Serv_Precos With {.Ordem_Tabela_Preco = 1, .Preco = 10D}}},
                                                  {"Filiais", {New Filiais With {.Ordem = 3, .Codigo = "001", .Razao_Social = "Matriz"}}},
                                                  {"Prod_Serv_Filial", {New Prod_Serv_Filial With {.Ordem_Filial = 3, .Preco_Custo = 6.2D, .Preco_Custo_Medio = 5.9D}}}})
 
-        Assert.Contains("View_Prod_Serv_Altera_Precos", Avisos)
+        Assert.Null(Grade)
         Dim Precos = Linhas.Cast(Of Object)().ToList()
         Assert.Equal({"Varejo", "Atacado"}, Precos.Select(Function(L) CStr(L.Nome_Tabela_Preco)))
         Assert.Equal({10D, 0D}, Precos.Select(Function(L) CDec(L.Preco_Tabela)))

@@ -23,6 +23,8 @@ Public Class Classe_ProdServ
         MyBase.New(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
         Me.With_Colecoes = With_Colecoes
         Me.With_Informacoes_Complementares = With_Informacoes_Complementares
+        ' Another product read has prices of its own: the prices tab reads them (Controlador_Precos of that product) again.
+        AddHandler PropertyChanged, Sub(S, E) If E.PropertyName = "Linha" Then Envia_Propriedade_Alterada("View_Prod_Serv_Altera_Precos")
     End Sub
 
     Public ReadOnly Property With_Colecoes As Boolean
