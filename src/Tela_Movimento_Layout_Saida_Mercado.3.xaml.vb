@@ -178,7 +178,15 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     ''' Edita um movimento na tela de movimento
     ''' </summary>
     ''' <param name="Valor_Localizar">Objeto para identificar qual é o movimento a ser editado</param>
-    Public Sub Editar(Valor_Localizar As Object, Optional Volta_Primeira_Aba As Boolean = True, Optional Procura_Codigo As Object = 0, Optional Usar_Ordem As Boolean = False) Implements ITela_Edicao_Local.Editar
+    Public Async Sub Editar(Valor_Localizar As Object, Optional Volta_Primeira_Aba As Boolean = True, Optional Procura_Codigo As Object = 0, Optional Usar_Ordem As Boolean = False) Implements ITela_Edicao_Local.Editar
+        ' As the sale screen's box: the sale of that number (or key, Usar_Ordem) is read with its
+        ' items; a number that finds nothing leaves the sale on screen as it was.
+        If Controlador_Movimento Is Nothing Then Exit Sub
+        If Await Controlador_Movimento.Editar_Ordem(Valor_Localizar, Volta_Primeira_Aba, False, Procura_Codigo, True,, Usar_Ordem) Then
+            Mudar_Estado_Gravacao_Movimento_Cabecalho()
+        Else
+            ShowSequenceNotFoundDialog()
+        End If
     End Sub
 
 #End Region

@@ -350,6 +350,27 @@ Public Class Movimento_Saida_Testes
     End Sub
 
     ''' <summary>
+    ''' A number typed in the sequence box of the movement screens that finds no movement (99) leaves the sale on screen with
+    ''' its items (10,00 and 7,00), so its F2 writes them and their total.
+    ''' </summary>
+    <Fact>
+    Public Sub Numero_Que_Nao_Acha_Venda_Deixa_A_Venda_Da_Tela_Com_Os_Itens()
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Venda As New Classe_Movimento_Saida_Tela_Saida(True)
+                Venda.Nova_Linha()
+                For Each Preco In {10D, 7D}
+                    Dim Item = Venda.Controlador_Itens.Instanciar_Linha()
+                    Item.Quantidade = 1D
+                    Item.Preco_Unitario = Preco
+                    Venda.Controlador_Itens.Lista_Adiciona_Linha(Item)
+                Next
+                Assert.False(Venda.Editar_Ordem("99", True, False, "99", True).Result)
+                Assert.Equal({10D, 7D}, Venda.Controlador_Itens.Lista_Sem_Excluidos.Select(Function(I) I.Preco_Unitario))
+            End Sub)
+    End Sub
+
+    ''' <summary>
     ''' Two sales in a row on one screen, the second new or a saved one opened from the search (Reaberta): the second's
     ''' NF-e asks its own exit date, not the first's 21/12 15:45.
     ''' </summary>

@@ -1,4 +1,4 @@
-Imports S9_Ambiente
+﻿Imports S9_Ambiente
 Imports S9_Ambiente.Enumerador
 Imports S9_Classe_Dados
 Imports S9_Excecao.Excecoes.Validacao
@@ -1431,12 +1431,13 @@ Public MustInherit Class Classe_Movimento
     ''' Reads the movement to edit: by its key with Usar_Ordem, else by its number (Sequencia) in the
     ''' current branch. The item whose code is Procura_Codigo (when given) becomes the current item.
     ''' Somente_Leitura reads it without taking it from another employee (Controlador_Checkout).
+    ''' A number that finds nothing leaves the movement on screen as it was, its items included; the
+    ''' movement found brings its own items in place of those (Limpar_Antes).
     ''' </summary>
     Public Function Editar_Ordem(Valor_Localizar As Object, Volta_Primeira_Aba As Boolean, Somente_Leitura As Boolean, Procura_Codigo As Object,
                                  Novo_Contexto As Boolean, Optional Limpar_Antes As Boolean = True, Optional Usar_Ordem As Boolean = False) As Task(Of Boolean)
         Dim Valor As Long
         If Valor_Localizar Is Nothing OrElse Not Long.TryParse(Valor_Localizar.ToString(), Valor) OrElse Valor = 0 Then Return Task.FromResult(False)
-        If Limpar_Antes Then Controlador_Itens.Inicia_Lista_Editavel()
         Dim Achou = Acha1(Valor, Novo_Contexto, Not Usar_Ordem)
         If Not Achou Then Return Task.FromResult(False)
         If Somente_Leitura Then Controlador_Checkout.Fechou_Movimento(Linha.Ordem)
