@@ -66,11 +66,15 @@ Public Class Lancamento_Contas_Testes
     End Sub
 
     ''' <summary>
-    ''' The entry's Total follows the value, discount and interest typed, and the account is written with it; a blank
+    ''' The entry's Total follows the value, discount and interest typed, and the account is written with it and with the
+    ''' bank (341) and card administrator (9) typed, by their keys, which show their codes again when it is read; a blank
     ''' plan is refused under the name the screen marks (Plano 3).
     ''' </summary>
     <Fact>
     Public Sub Valor_Digitado_Da_O_Total_Gravado_E_Plano_Em_Branco_Marca_O_Plano_3()
+        Dim Cadastros As New Dictionary(Of String, IEnumerable) From {
+            {"Bancos", {New Bancos With {.Ordem = 2, .Codigo = "341", .Nome = "Itaú"}}},
+            {"Administradoras_Cartao", {New Administradoras_Cartao With {.Ordem = 4, .Codigo = "9", .Nome = "Visa"}}}}
         Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
             Sub()
                 Dim Controlador As New Classe_Financeiro_Contas_Lancamento_v2(Pagar_Receber.Pagar, Tela_De_Origem.Contas_A_Pagar)
@@ -84,9 +88,15 @@ Public Class Lancamento_Contas_Testes
                 Assert.Equal("Plano 3", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Controlador.Gravar_Linha()).Nome_Campo)
                 Controlador.Detalhe_Plano_Contas3.Desabilita_Buscas = True
                 Controlador.Detalhe_Plano_Contas3.Valor_Salvar = 200
+                Controlador.Detalhe_Banco.Valor_Chave = "341"
+                Controlador.Detalhe_Cartao.Valor_Chave = "9"
                 Controlador.Gravar_Linha()
-            End Sub)
-        Assert.Equal(244D, Servidor.Inserida("Financeiro_Contas")("Valor_Total"))
+                Dim Lida As New Classe_Financeiro_Contas_Lancamento_v2(Pagar_Receber.Pagar, Tela_De_Origem.Contas_A_Pagar)
+                Lida.Linha = New Financeiro_Contas With {.Ordem_Banco = 2, .Ordem_Administradora_Cartao = 4}
+                Assert.Equal({"341", "9"}, {Lida.Detalhe_Banco.Valor_Chave, Lida.Detalhe_Cartao.Valor_Chave})
+            End Sub, Cadastros)
+        Dim Gravada = Servidor.Inserida("Financeiro_Contas")
+        Assert.Equal({CObj(244D), 2, 4}, {Gravada("Valor_Total"), Gravada("Ordem_Banco"), Gravada("Ordem_Administradora_Cartao")})
     End Sub
 
 End Class

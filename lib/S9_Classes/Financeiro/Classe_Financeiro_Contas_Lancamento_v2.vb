@@ -135,7 +135,8 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
     Public Property Corrigir_Dados As Boolean
 
     ''' <summary>
-    ''' Checks the account (Validar_Conta) and writes it; an account typed with no base value takes its total. A
+    ''' Checks the account (Validar_Conta) and writes it with the bank and card administrator chosen (Detalhe_Banco,
+    ''' Detalhe_Cartao); an account typed with no base value takes its total. A
     ''' correction (Corrigir_Dados) writes only an account already written and not cancelled, with its values as they are.
     ''' </summary>
     Public Overrides Sub Gravar_Linha()
@@ -146,6 +147,8 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
         ElseIf Linha.Valor_Base = 0 Then
             Linha.Valor_Base = Linha.Valor_Total
         End If
+        Linha.Ordem_Banco = Ordem(Detalhe_Banco)
+        Linha.Ordem_Administradora_Cartao = Ordem(Detalhe_Cartao)
         MyBase.Gravar_Linha()
         Corrigir_Dados = False
     End Sub
@@ -268,13 +271,17 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
         If Linha.Situacao = Codigo(Situacao_Conta.Cancelada) Then Throw New Campo_Incorreto("Situação", "Contas canceladas não podem ser corrigidas.")
     End Sub
 
-    ''' <summary>The account; its CNAB remittance file (Arquivo_Cnab) is read again with it.</summary>
+    ''' <summary>The account, with its bank and card administrator (Detalhe_Banco, Detalhe_Cartao); its CNAB remittance file (Arquivo_Cnab) is read again with it.</summary>
     Public Overrides Property Linha As Financeiro_Contas
         Get
             Return MyBase.Linha
         End Get
         Set(value As Financeiro_Contas)
             MyBase.Linha = value
+            If value IsNot Nothing Then
+                Detalhe_Banco.Valor_Salvar = value.Ordem_Banco
+                Detalhe_Cartao.Valor_Salvar = value.Ordem_Administradora_Cartao
+            End If
             Envia_Propriedade_Alterada("Arquivo_Cnab")
         End Set
     End Property

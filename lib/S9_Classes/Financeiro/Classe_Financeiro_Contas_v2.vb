@@ -248,7 +248,7 @@ Public Class Classe_Financeiro_Contas_v2
         MyBase.Gravar_Linha()
     End Sub
 
-    Private Shared Function Ordem(Detalhe As Detalhes_Sub_Tabela) As Integer
+    Protected Shared Function Ordem(Detalhe As Detalhes_Sub_Tabela) As Integer
         Return If(Detalhe.Valor_Salvar Is Nothing OrElse Not IsNumeric(Detalhe.Valor_Salvar), 0, CInt(Detalhe.Valor_Salvar))
     End Function
 
