@@ -29,6 +29,20 @@ Public Class Conta_Caderno_Testes
         Assert.Equal("Qtde.", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Classe_Financeiro_Conta_Caderno_v2.Preencher_Linha(Linha, 1, 7, 0, 0, 0, Nothing, 9, 0, 0, "1234", Nothing)).Nome_Campo)
     End Sub
 
+    ''' <summary>The sale typed in the entry (its number, 1) is looked up among the exit movements of the entry's branch (3).</summary>
+    <Fact>
+    Public Sub Venda_Digitada_E_Procurada_Na_Filial_Do_Lancamento()
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Controlador As New Classe_Financeiro_Conta_Caderno_v2()
+                Controlador.Nova_Linha()
+                Controlador.Detalhe_Movimento.Valor_Chave = "1"
+            End Sub)
+        Dim Busca = Servidor.Comandos.FindLastIndex(Function(C) C.Contains("FROM [dbo].[Movimento]"))
+        Dim Filial = Text.RegularExpressions.Regex.Match(Servidor.Comandos(Busca), "\[Ordem_Filial\] = (@p__linq__\d+)").Groups(1).Value
+        Assert.Equal(3, Servidor.Valores(Busca)(Filial))
+    End Sub
+
     <Fact>
     Public Sub Lancamento_Lido_Da_Busca_E_Regravado_Sobre_Si_E_O_Recibo_E_Do_Seu_Cliente_E_Valor()
         Dim Controlador As New Classe_Financeiro_Conta_Caderno_v2()

@@ -25,9 +25,18 @@ Public Class Classe_Financeiro_Conta_Caderno_v2
     Public ReadOnly Property Detalhe_Vendedor As New Detalhes_Sub_Tabela(Of Funcionarios, View_Financeiro_Contas_Busca_Conta_Caderno)(Conexao_Atual, "Codigo", "Apelido", "Ordem")
     Public ReadOnly Property Detalhe_Vendedor2 As New Detalhes_Sub_Tabela(Of Funcionarios, View_Financeiro_Contas_Busca_Conta_Caderno)(Conexao_Atual, "Codigo", "Apelido", "Ordem")
     Public ReadOnly Property Detalhe_Prod_Serv As New Detalhes_Sub_Tabela(Of Prod_Serv, View_Financeiro_Contas_Busca_Conta_Caderno)(Conexao_Atual, "Codigo", "Nome", "Ordem")
-    ''' <summary>The exit movement typed by its sequence (Valor_Chave); Valor_Salvar is its Ordem.</summary>
+    ''' <summary>
+    ''' The exit movement typed by its sequence (Valor_Chave), which counts per branch: among those of the entry's branch
+    ''' (Detalhe_Filial); Valor_Salvar is its Ordem.
+    ''' </summary>
     Public ReadOnly Property Detalhe_Movimento As New Detalhes_Sub_Tabela(Of Movimento, View_Financeiro_Contas_Busca_Conta_Caderno)(Conexao_Atual, "Sequencia", "Sequencia", "Ordem",
-                                                                                                                                Filtro:=Function(M) M.Entrada_Saida = "S")
+                                                                                                                                Filtro:=Function(M) M.Entrada_Saida = "S" AndAlso M.Ordem_Filial = Ordem_Filial_Lancamento)
+
+    Private ReadOnly Property Ordem_Filial_Lancamento As Integer
+        Get
+            Return Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Filial)
+        End Get
+    End Property
 
     ''' <summary>The exit movement the entry came from, as the screen opened from a sale names it (Detalhe_Movimento).</summary>
     Public ReadOnly Property Detalhe_Movimento_Gerado As Detalhes_Sub_Tabela(Of Movimento, View_Financeiro_Contas_Busca_Conta_Caderno)
