@@ -40,7 +40,8 @@ Public Class Campos_Ligados_Testes
     ''' defaults, a sale's export information, a complementary note's other values, the grouped and pending collection
     ''' searches, the purchase orders' settings, the sent e-mails, a tax class's related operations, the receipt of several
     ''' accounts, the sales goals, message folders, bank slips, delivery address, my list, fiscal document popups and a
-    ''' carrier's authorised document, and others.
+    ''' carrier's authorised document, the account book closing's and the transfer's settings, the sale's operation swap,
+    ''' and others.
     ''' </summary>
     <Fact>
     Public Sub Controles_Ligados_A_Membros_Do_Controlador()
@@ -111,6 +112,9 @@ Public Class Campos_Ligados_Testes
         Ligados("Tela_Rel_Comparativo_Vendas_Compras", GetType(Classe_Relatorio_Comparativo_Vendas_Compras), "", "cboMes", "cboAno")
         Ligados("UC_Movimento_Descontos_Acrescimos_Adm", GetType(Classe_Liberar_Limite_Desconto_Acrescimo_Movimento), "", "Desconto_Prod", "Desconto_Serv")
         Ligados("Tela_Plano_Contas_Nivel3_Basico", GetType(Classe_Plano_Contas3), "", "Lista_Cadastrados")
+        Ligados("Tela_Conta_Caderno_Fecha_Conta_Configuracoes", GetType(Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2), "", "Plano_Contas3_Busca", "Operacao_Saida_Busca", "Busca_Conta_Bancaria")
+        Ligados("Tela_Transferencia_Entre_Filiais_Configuracoes", GetType(Classe_Saida_Tela_Transferencia), "", "Operacao_Saida_Busca", "Operacao_Entrada_Busca")
+        Ligados("OperationSwapControl", GetType(S9_Utilitarios_Dados.Detalhes_Sub_Tabela(Of S9_Classe_Dados.Operacoes)), "Detalhe_Operacao.", "JaltaRioTextBox_Operacao", "Operacao_Nome")
     End Sub
 
     ''' <summary>
