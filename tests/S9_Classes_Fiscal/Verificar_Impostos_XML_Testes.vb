@@ -32,4 +32,25 @@ Public Class Verificar_Impostos_XML_Testes
         Assert.Null(Itens(3).Linha_Banco_Dados.PIS_COFINS_CST)
     End Sub
 
+    ''' <summary>
+    ''' The Outros tab shows the item's CFOP (1102) with its name, and 1403 typed in its CFOP box becomes the item's CFOP:
+    ''' its key, code and name, and the note's CFOP.
+    ''' </summary>
+    <Fact>
+    Public Sub CFOP_Digitado_Na_Aba_Outros_Vai_Ao_Item()
+        Const Tela = "UC_Movimento_Verificar_Impostos_XML_Outros"
+        Dim Item As New Movimento_Item_Entrada
+        Dim Linha = Item.Linha_Banco_Dados
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Linha.Ordem_CFOP_Prod_NF = 5
+                Assert.Equal("Compra", Campos_Ligados_Testes.Ler(Item, Campos_Ligados_Testes.Caminho(Tela, "CFOP_Nome", "Text")))
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"CFOP", {New S9_Classe_Dados.CFOP With {.Ordem = 5, .Codigo = "1102", .Nome = "Compra"}}}})
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub() Campos_Ligados_Testes.Escrever(Item, Campos_Ligados_Testes.Caminho(Tela, "CFOP", "Text"), "1403"),
+            New Dictionary(Of String, IEnumerable) From {{"CFOP", {New S9_Classe_Dados.CFOP With {.Ordem = 8, .Codigo = "1403", .Nome = "Compra com ST"}}}})
+        Assert.Equal(8, Linha.Ordem_CFOP_Prod_NF)
+        Assert.Equal({"1403", "Compra com ST", "1403"}, {Linha.Codigo_CFOP_Prod_NF, Linha.Nome_CFOP_Prod_NF, Linha.CFOP_NF})
+    End Sub
+
 End Class

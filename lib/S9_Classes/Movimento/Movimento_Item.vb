@@ -323,30 +323,47 @@ Public Class Movimento_Item
         End Set
     End Property
 
-    ''' <summary>The item's CFOP on notes, for a product (Linha_Banco_Dados.Ordem_CFOP_Prod_NF).</summary>
+    ''' <summary>The item's CFOP on notes, for a product (Linha_Banco_Dados.Ordem_CFOP_Prod_NF, its code and name).</summary>
     Public ReadOnly Property Detalhe_CFOP_Prod_NF As Detalhes_Sub_Tabela(Of CFOP)
         Get
             If _Detalhe_CFOP_Prod_NF Is Nothing Then
-                _Detalhe_CFOP_Prod_NF = Criar_Detalhe_CFOP(_Linha_Banco_Dados.Ordem_CFOP_Prod_NF, Sub(Ordem) _Linha_Banco_Dados.Ordem_CFOP_Prod_NF = Ordem)
+                _Detalhe_CFOP_Prod_NF = Criar_Detalhe_CFOP(_Linha_Banco_Dados.Ordem_CFOP_Prod_NF, Sub(Ordem) _Linha_Banco_Dados.Ordem_CFOP_Prod_NF = Ordem,
+                                                           Sub(Codigo, Nome)
+                                                               _Linha_Banco_Dados.Codigo_CFOP_Prod_NF = Codigo
+                                                               _Linha_Banco_Dados.Nome_CFOP_Prod_NF = Nome
+                                                               _Linha_Banco_Dados.CFOP_NF = Codigo
+                                                           End Sub)
             End If
             Return _Detalhe_CFOP_Prod_NF
         End Get
     End Property
 
-    ''' <summary>The item's CFOP on notes, for a service (Linha_Banco_Dados.Ordem_CFOP_Serv_NF).</summary>
+    ''' <summary>The item's CFOP on notes, for a service (Linha_Banco_Dados.Ordem_CFOP_Serv_NF, its code and name).</summary>
     Public ReadOnly Property Detalhe_CFOP_Serv_NF As Detalhes_Sub_Tabela(Of CFOP)
         Get
             If _Detalhe_CFOP_Serv_NF Is Nothing Then
-                _Detalhe_CFOP_Serv_NF = Criar_Detalhe_CFOP(_Linha_Banco_Dados.Ordem_CFOP_Serv_NF, Sub(Ordem) _Linha_Banco_Dados.Ordem_CFOP_Serv_NF = Ordem)
+                _Detalhe_CFOP_Serv_NF = Criar_Detalhe_CFOP(_Linha_Banco_Dados.Ordem_CFOP_Serv_NF, Sub(Ordem) _Linha_Banco_Dados.Ordem_CFOP_Serv_NF = Ordem,
+                                                           Sub(Codigo, Nome)
+                                                               _Linha_Banco_Dados.Codigo_CFOP_Serv_NF = Codigo
+                                                               _Linha_Banco_Dados.Nome_CFOP_Serv_NF = Nome
+                                                               _Linha_Banco_Dados.CFOP_NF = Codigo
+                                                           End Sub)
             End If
             Return _Detalhe_CFOP_Serv_NF
         End Get
     End Property
 
-    Private Shared Function Criar_Detalhe_CFOP(Ordem As Integer, Gravar As Action(Of Integer)) As Detalhes_Sub_Tabela(Of CFOP)
+    ''' <summary>
+    ''' The CFOP field of the key Ordem: the key chosen or typed goes to the item (Gravar), and so do the code and name
+    ''' of the CFOP found (Gravar_Codigo) once they are shown, typed or picked.
+    ''' </summary>
+    Private Shared Function Criar_Detalhe_CFOP(Ordem As Integer, Gravar As Action(Of Integer), Gravar_Codigo As Action(Of String, String)) As Detalhes_Sub_Tabela(Of CFOP)
         Dim Detalhe As New Detalhes_Sub_Tabela(Of CFOP)(S9DbContext.Conexao, "Codigo", "Nome", "Ordem", 0, Function(C) Not C.Inativo)
         If Ordem <> 0 Then Detalhe.Valor_Salvar = Ordem
         AddHandler Detalhe.Valor_SalvarChanged, Sub() Gravar(CInt(If(Detalhe.Valor_Salvar, 0)))
+        AddHandler Detalhe.PropertyChanged, Sub(Origem, e)
+                                                If e.PropertyName = "Valor_Detalhe" AndAlso Val(If(Detalhe.Valor_Salvar, 0)) <> 0 Then Gravar_Codigo(CStr(Detalhe.Valor_Chave), CStr(Detalhe.Valor_Detalhe))
+                                            End Sub
         Return Detalhe
     End Function
 #End Region
