@@ -1,4 +1,4 @@
-﻿Imports S9_Ambiente
+Imports S9_Ambiente
 Imports S9_Ambiente.Enumerador
 Imports S9_Classe_Dados
 Imports S9_Excecao.Excecoes.Validacao
