@@ -46,4 +46,18 @@ Public Class Cartoes_Filiais_Testes
         Assert.Equal("Qtde.", Assert.Throws(Of Campo_Incorreto)(Sub() Cartoes.Adicionar_Cartao()).Nome_Campo)
     End Sub
 
+    <Fact>
+    Public Sub Tipo_Escolhido_Na_Lista_E_O_Do_Cartao_E_O_Debito_E_Reconhecido()
+        Dim Cartoes As New Classe_Administradora_Cartoes
+        Cartoes.Linha = New Administradoras_Cartao With {.Codigo = "11", .Nome = "Debito Onze"}
+        Cartoes.Detalhe_Bandeira.Desabilita_Buscas = True
+        Cartoes.Detalhe_Bandeira.Valor_Salvar = 1
+        Assert.Equal("Tipo", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Cartoes.Validar()).Nome_Campo)
+
+        Campos_Ligados_Testes.Escolher(Cartoes, Cartoes.Lista_Tipos_Cartao, "UC_Cartoes_Geral", "Combo_Tipo_Cartao", "Cartão de Débito")
+        Cartoes.Validar()
+        ' The screen's SelectionChanged takes the card for a debit one by the code of Tipo_Cartao.Débito.
+        Assert.Equal(CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Financeiro.Tipo_Cartao.Débito)), Cartoes.Linha.Tipo)
+    End Sub
+
 End Class

@@ -58,6 +58,9 @@ Public Class Classe_Administradora_Cartoes
     ''' <summary>The kinds of card an administrator may be.</summary>
     Public Shared ReadOnly Property Tipos_Cartao As Tipos_Conta() = {Tipos_Conta.Cart_o_de_Cr_dito, Tipos_Conta.Cart_o_de_D_bito, Tipos_Conta.Cart_o_de_Conv_nio}
 
+    ''' <summary>The kinds of card (Tipos_Cartao) as the type combo offers them: the code is the row's Tipo.</summary>
+    Public ReadOnly Property Lista_Tipos_Cartao As JaltaRio_Funcoes.Lista_Combo = JaltaRio_Funcoes.Ex_Enumeradores.Listar(Of Tipos_Conta)(Nothing, Function(E) Tipos_Cartao.Contains(CType(E.Valor, Tipos_Conta)))
+
     Public Overrides Property Linha As Administradoras_Cartao
         Get
             Return MyBase.Linha

@@ -1,7 +1,7 @@
 Namespace Enumerador.Financeiro
 
     Public Enum Tipo_Cartao
-        Débito
+        <Enumerador(7, "Cartão de Débito")> Débito
     End Enum
 
 End Namespace
