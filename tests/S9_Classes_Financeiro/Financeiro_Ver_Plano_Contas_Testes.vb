@@ -48,4 +48,14 @@ Public Class Financeiro_Ver_Plano_Contas_Testes
         Assert.All(Membros, Sub(M) Assert.NotNull(GetType(Plano_Contas2).GetProperty(M)))
     End Sub
 
+    <Fact>
+    Public Sub Cadastro_Basico_Do_Nivel3_De_Despesas_Propoe_O_Codigo_Livre_Entre_Todas_As_Contas()
+        ' Expense accounts 1 to 5 and revenue account 6: opened for expenses, the register proposes 7, which no account has.
+        Dim Contas = Enumerable.Range(1, 6).Select(Function(C) New Plano_Contas3 With {.Ordem = C, .Codigo = CStr(C), .Rec_Desp = If(C = 6, "R", "D")}).ToList()
+        Dim Proposto As Long
+        Consultas_Traduzidas_Testes.Servidor(Sub() Proposto = New Classe_Plano_Contas3("D").Proximo_Codigo(9999, "Codigo", False, 0, "Ordem_Filial", "", False),
+                                             New Dictionary(Of String, IEnumerable) From {{"Plano_Contas3", Contas}})
+        Assert.Equal(7L, Proposto)
+    End Sub
+
 End Class

@@ -21,6 +21,11 @@ Public MustInherit Class Classe_Financeiro_Cadastro_Base(Of T As {Class, New})
         Return Contexto.Set(Of T)()
     End Function
 
+    ''' <summary>The rows whose codes a new code must not repeat (those of Linhas unless a register says otherwise).</summary>
+    Protected Overridable Function Linhas_Codigos(Contexto As S9DbContext) As IQueryable(Of T)
+        Return Linhas(Contexto)
+    End Function
+
     Private Shared Function Igual(Campo As String, Valor As Object) As Expression(Of Func(Of T, Boolean))
         Dim Propriedade = GetType(T).GetProperty(Campo)
         Dim Tipo = If(Nullable.GetUnderlyingType(Propriedade.PropertyType), Propriedade.PropertyType)
@@ -58,7 +63,7 @@ Public MustInherit Class Classe_Financeiro_Cadastro_Base(Of T As {Class, New})
                                    Optional Prefixo As String = "", Optional Preencher_Zeros As Boolean = False) As Long
         Dim Usados As New HashSet(Of Long)
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
-            Dim Consulta As IQueryable(Of T) = Linhas(Contexto)
+            Dim Consulta As IQueryable(Of T) = Linhas_Codigos(Contexto)
             If Por_Filial Then Consulta = Consulta.Where(Igual(Campo_Filial, Ordem_Filial))
             For Each Linha_Lida In Consulta.AsNoTracking().ToList()
                 Dim Valor = Valor_Campo(Linha_Lida, Campo)

@@ -32,6 +32,11 @@ Public Class Classe_Plano_Contas3
                Select P3
     End Function
 
+    ''' <summary>A new code is free among all level 3 accounts, whatever their kind: the code box finds any of them.</summary>
+    Protected Overrides Function Linhas_Codigos(Contexto As S9DbContext) As IQueryable(Of Plano_Contas3)
+        Return Contexto.Set(Of Plano_Contas3)()
+    End Function
+
     Public Overrides Property Linha As Plano_Contas3
         Get
             Return MyBase.Linha
