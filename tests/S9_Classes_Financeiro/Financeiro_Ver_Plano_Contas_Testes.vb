@@ -58,4 +58,21 @@ Public Class Financeiro_Ver_Plano_Contas_Testes
         Assert.Equal(7L, Proposto)
     End Sub
 
+    <Fact>
+    Public Sub Conta_Do_Nivel1_Grava_Receita_Marcada_Como_R_E_Desmarcada_Como_D()
+        ' The basic register's RECEITA is the row's kind; left unchecked, the account is an expense one.
+        Assert.Equal("Linha.Rec_Desp", Campos_Ligados_Testes.Caminho("Tela_Plano_Contas_Nivel1_Basico", "Receita", "IsChecked"))
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                                For Each Tipo In {"R", Nothing}
+                                                                    Dim Contas As New Classe_Plano_Contas1
+                                                                    Contas.Nova_Linha()
+                                                                    Contas.Linha.Codigo = "4"
+                                                                    Contas.Linha.Nome = "Outras Receitas"
+                                                                    Contas.Linha.Rec_Desp = Tipo
+                                                                    Contas.Gravar_Linha()
+                                                                Next
+                                                            End Sub)
+        Assert.Equal({"R", "D"}, Servidor.Valores.Where(Function(V, I) Servidor.Comandos(I).StartsWith("INSERT [dbo].[Plano_Contas1](")).Select(Function(V) V("Rec_Desp")))
+    End Sub
+
 End Class
