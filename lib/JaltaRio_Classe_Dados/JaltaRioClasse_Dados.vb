@@ -203,13 +203,26 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
     ''' read with it; Novo_Contexto reads it in a fresh context, dropping unsaved changes.
     ''' Returns False, with no current row, when none is found; a new row not yet written that meets the
     ''' condition by what was typed into it (a code that finds nothing) then stays current, in its context, to be
-    ''' written under it.
+    ''' written under it; a stored row that meets it only by what was typed over it gives what was typed to a new row
+    ''' instead, and is left as stored.
     ''' </summary>
     Public Overridable Function Acha1(Condicao As Expression(Of Func(Of Entidade, Boolean)), Optional Incluir As String() = Nothing, Optional Novo_Contexto As Boolean = False) As Boolean
         Dim Situacao_Anterior = Situacao_Linha
         Situacao_Linha = Situacao_Linha.Buscando_Linha
         Dim Nova As Entidade = If(_Linha_Nova, _Linha, Nothing)
         Dim Contexto_Nova As Contexto = If(Nova IsNot Nothing AndAlso Not _Contexto_Externo, _Contexto_Linha, Nothing)
+        ' A stored row: the row as stored and what was typed over it, read before its context is dropped (its changes not
+        ' detected, as the search does not detect them).
+        Dim Guardada As Entidade = Nothing, Digitados As New Dictionary(Of String, Object), Entrada As ObjectStateEntry = Nothing
+        If Nova Is Nothing AndAlso _Linha IsNot Nothing AndAlso _Contexto_Linha IsNot Nothing AndAlso DirectCast(_Contexto_Linha, IObjectContextAdapter).ObjectContext.ObjectStateManager.TryGetObjectStateEntry(_Linha, Entrada) AndAlso Entrada.State <> EntityState.Added Then
+            Guardada = New Entidade
+            For Campo = 0 To Entrada.OriginalValues.FieldCount - 1
+                Dim Propriedade = GetType(Entidade).GetProperty(Entrada.OriginalValues.GetName(Campo))
+                Dim Antes = If(Entrada.OriginalValues.IsDBNull(Campo), Nothing, Entrada.OriginalValues(Campo))
+                Propriedade.SetValue(Guardada, Antes)
+                If Not Equals(Antes, Propriedade.GetValue(_Linha)) Then Digitados(Propriedade.Name) = Propriedade.GetValue(_Linha)
+            Next
+        End If
         Try
             If Contexto_Nova IsNot Nothing Then
                 ' The new row keeps its context until the search is known.
@@ -234,6 +247,16 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
                 Situacao_Linha = Situacao_Anterior
                 Return False
             End If
+            If Encontrada Is Nothing AndAlso Guardada IsNot Nothing AndAlso Atende(Condicao, _Linha, Guardada) Then
+                Dim Anterior = _Linha
+                Nova_Linha()
+                For Each Digitado In Digitados
+                    Dim Propriedade = GetType(Entidade).GetProperty(Digitado.Key)
+                    Propriedade.SetValue(Linha, Digitado.Value)
+                    Propriedade.SetValue(Anterior, Propriedade.GetValue(Guardada))
+                Next
+                Return False
+            End If
             If Contexto_Nova IsNot Nothing AndAlso Contexto_Nova IsNot _Contexto_Lista Then Contexto_Nova.Dispose()
             Linha_Nova = False
             Linha = Encontrada
@@ -246,11 +269,11 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
         End Try
     End Function
 
-    ''' <summary>True when the row meets the condition by what was typed into it (a blank row does not meet it).</summary>
-    Private Shared Function Atende(Condicao As Expression(Of Func(Of Entidade, Boolean)), Linha As Entidade) As Boolean
+    ''' <summary>True when the row meets the condition by what was typed into it (a blank row, or the row as stored, does not meet it).</summary>
+    Private Shared Function Atende(Condicao As Expression(Of Func(Of Entidade, Boolean)), Linha As Entidade, Optional Antes As Entidade = Nothing) As Boolean
         Try
             Dim Teste = Condicao.Compile()
-            Return Teste(Linha) AndAlso Not Teste(New Entidade)
+            Return Teste(Linha) AndAlso Not Teste(If(Antes, New Entidade))
         Catch
             Return False
         End Try

@@ -178,4 +178,20 @@ Public Class JaltaRioClasse_Dados_Testes
         Assert.Contains("detalhe", Traduzida.Message)
     End Sub
 
+    <Fact>
+    Public Sub Codigo_Livre_Digitado_Sobre_Linha_Gravada_Vira_Nova_Linha_E_A_Gravada_Fica_Como_Esta()
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {{"Centro_Custo", {New Centro_Custo With {.Ordem = 78, .Codigo = "78", .Nome = "Vendas"}}}}
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                                Dim Centros As New Classe_Centro_Custo
+                                                                Assert.True(Centros.Acha1(78, False))
+                                                                Centros.Linha.Codigo = "999"
+                                                                Linhas.Clear() ' no centre has 999
+                                                                Assert.False(Centros.Acha1(999, False))
+                                                                Centros.Linha.Nome = "Novo Centro"
+                                                                Centros.Gravar_Linha()
+                                                            End Sub, Linhas)
+        Assert.Equal({"999", "Novo Centro"}, {"Codigo", "Nome"}.Select(Function(C) Servidor.Inserida("Centro_Custo")(C)))
+        Assert.DoesNotContain(Servidor.Comandos, Function(C) C.StartsWith("UPDATE"))
+    End Sub
+
 End Class

@@ -15,4 +15,15 @@ Public Class Cli_For_Faixa_Codigo_Testes
         Assert.Throws(Of Campo_Incorreto)(Sub() Classe_Cli_For.Verificar_Faixa(2000, 0, 1999))
     End Sub
 
+    <Fact>
+    Public Sub Codigo_Que_Nenhum_Cadastro_Tem_Fica_No_Novo_Cliente_Sem_Mensagem()
+        Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                 Dim Cliente As New Classe_Cli_For
+                                                 Cliente.Nova_Linha()
+                                                 Cliente.Linha.Codigo = "77"
+                                                 Assert.False(Cliente.Acha1(77, True, False))
+                                                 Assert.Equal("", Cliente.Mensagem_Erro_Busca)
+                                             End Sub)
+    End Sub
+
 End Class

@@ -541,7 +541,8 @@ Public Class Classe_Cli_For
 
     ''' <summary>
     ''' Reads the row of code Valor (of key Valor with Usar_Ordem), only an active one with
-    ''' Somente_Ativos. When none is found Mensagem_Erro_Busca tells why.
+    ''' Somente_Ativos. When a row has the code but is not found so (an inactive one), Mensagem_Erro_Busca tells why;
+    ''' a code no row has (a new customer's) gives no message.
     ''' </summary>
     Public Overloads Function Acha1(Valor As Long, Somente_Ativos As Boolean, Usar_Ordem As Boolean) As Boolean
         Dim Texto_Codigo = Valor.ToString()
@@ -554,7 +555,7 @@ Public Class Classe_Cli_For
             Achou = Acha1(Function(C) C.Codigo = Texto_Codigo AndAlso (Not Somente_Ativos OrElse Nao_Validar_Permissoes OrElse C.Status <> 0), Nothing, True)
         End If
         If Achou Then Carregar_Controladores_Utilizados()
-        If Not Achou AndAlso Valor <> 0 Then
+        If Not Achou AndAlso Valor <> 0 AndAlso Contexto_Linha.Set(Of Cli_For)().Any(Function(C) (Usar_Ordem AndAlso C.Ordem = Ordem) OrElse (Not Usar_Ordem AndAlso C.Codigo = Texto_Codigo)) Then
             Mensagem_Erro_Busca = If(Somente_Ativos, "Nenhum cadastro ativo encontrado com o código " & Texto_Codigo & ".", "Nenhum cadastro encontrado com o código " & Texto_Codigo & ".")
         End If
         Return Achou
