@@ -69,6 +69,20 @@ Public Class Compromissos_Testes
     End Sub
 
     <Fact>
+    Public Sub Compromisso_Novo_Vem_Na_Meia_Hora_Do_Relogio_No_Dia_Mostrado()
+        Dim Compromissos As Classe_Compromissos = Nothing
+        Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                 Compromissos = New Classe_Compromissos With {.Data_Selecionada = #3/10/2026#}
+                                                 Compromissos.Nova_Linha()
+                                             End Sub)
+        Dim Inicio = Compromissos.Linha.Hora_Inicial.Value
+
+        Assert.Equal(#3/10/2026#, Inicio.Date)
+        Assert.Equal(0, Inicio.Minute Mod 30)
+        Assert.InRange(Date.Now.TimeOfDay - Inicio.TimeOfDay, TimeSpan.Zero, TimeSpan.FromMinutes(30))
+    End Sub
+
+    <Fact>
     Public Sub Calendario_Divide_A_Meia_Hora_Antes_O_Compromisso_E_A_Sobra_Depois()
         Dim Item As New View_Compromissos With {.Hora_Inicial = New Date(2026, 3, 10, 9, 10, 0), .Hora_Final = New Date(2026, 3, 10, 10, 40, 0)}
         Assert.Equal({"10*", "90*", "20*"}, S9_Telas.Compromissos.Converters.Calculo_Tamanho_Calendario.Calcular_Tamanhos(Item))

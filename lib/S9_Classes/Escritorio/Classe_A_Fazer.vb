@@ -34,7 +34,7 @@ Public Class Classe_A_Fazer
         End Get
     End Property
 
-    ''' <summary>The load asked last (Carregar's UserState): an older load finishing later leaves Linha alone.</summary>
+    ''' <summary>The load asked last (Carregar's UserState).</summary>
     Public ReadOnly Property Ultimo_Alterador_De_Codigos As Object
         Get
             Return _Carregamentos
@@ -58,17 +58,13 @@ Public Class Classe_A_Fazer
         Return Consulta.OrderBy(Function(A) A.Concluido).ThenBy(Function(A) A.Prioridade).ThenBy(Function(A) A.Terminar_Ate).ThenBy(Function(A) A.Titulo)
     End Function
 
-    ''' <summary>Reads the item Ordem into Linha (off the screen's thread); False when there is none.</summary>
+    ''' <summary>Reads the item Ordem into Linha before it returns (the screen reads Linha right after the call when a row was on screen); False when there is none.</summary>
     Public Function Carregar(Valor_Localizar As Object, Optional Procura_Codigo As Object = 0, Optional UserState As Object = Nothing) As Task(Of Boolean)
         _Carregamentos += 1
-        Dim Este = _Carregamentos
         Dim Ordem = CInt(Val(If(Valor_Localizar, 0)))
-        Return Task.Run(Function()
-                            Dim Achou = Acha1(Function(A) A.Ordem = Ordem, Nothing, True)
-                            If Este <> _Carregamentos Then Return Achou
-                            If Achou Then Detalhe_Areas.Valor_Salvar = Linha.Ordem_Area
-                            Return Achou
-                        End Function)
+        Dim Achou = Acha1(Function(A) A.Ordem = Ordem, Nothing, True)
+        If Achou Then Detalhe_Areas.Valor_Salvar = Linha.Ordem_Area
+        Return Task.FromResult(Achou)
     End Function
 
 #End Region

@@ -161,7 +161,7 @@ Public Class Classe_Compromissos
         MyBase.Nova_Linha()
         Linha.Ordem_Funcionario = Ordem_Funcionario_Selecionado
         Dim Agora = Date.Now
-        Linha.Hora_Inicial = Data_Selecionada.Date.AddMinutes((Agora.Hour * 60 + Agora.Minute) \ 30 * 30)
+        Linha.Hora_Inicial = Data_Selecionada.Date.AddMinutes(((Agora.Hour * 60 + Agora.Minute) \ 30) * 30)
         Linha.Hora_Final = Linha.Hora_Inicial.Value.AddMinutes(30)
         Lista_Funcionarios_Copiar.Clear()
         Repetir = False

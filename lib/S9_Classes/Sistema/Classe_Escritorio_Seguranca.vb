@@ -18,8 +18,8 @@ Public Class Classe_Escritorio_Seguranca(Of Tipo_Grupo As {Class, New, ITipoDeta
     ''' <summary>The record whose permissions these are (0: not saved yet).</summary>
     Public Property Ordem_Pai As Integer
 
-    Public Property Lista_Seguranca_Funcionarios As New ObservableCollection(Of Tipo_Funcionario)
-    Public Property Lista_Seguranca_Grupos As New ObservableCollection(Of Tipo_Grupo)
+    Public Property Lista_Seguranca_Funcionarios As ObservableCollection(Of Tipo_Funcionario) = New JaltaRio_Funcoes.JaltaRio.Async.AsyncObservableCollection(Of Tipo_Funcionario)
+    Public Property Lista_Seguranca_Grupos As ObservableCollection(Of Tipo_Grupo) = New JaltaRio_Funcoes.JaltaRio.Async.AsyncObservableCollection(Of Tipo_Grupo)
 
     ''' <summary>The employees last chosen on the add screen (it opens with them marked).</summary>
     Public Property Lista_Funcionarios_Adicionados As New ObservableCollection(Of FuncionariosBase)
