@@ -72,4 +72,19 @@ Public Class Transferencia_Testes
         Assert.Equal(3D, Classe_ProdServ_Estoque.Saldo(Itens, Movimentos, 9, 2))
     End Sub
 
+    ''' <summary>After Novo the screen shows no destination, and branch 2 chosen again in the search becomes the next transfer's.</summary>
+    <Fact>
+    Public Sub Segunda_Transferencia_Na_Tela_Toma_A_Filial_Escolhida_De_Novo()
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Transferencia As New Classe_Saida_Tela_Transferencia(False)
+                Transferencia.Nova_Linha()
+                Transferencia.Controlador_Saida_Transferencia.Detalhes_Filial_Para.Selecao_Concluida(2)
+                Transferencia.Nova_Linha()
+                Assert.Equal("", Transferencia.Controlador_Saida_Transferencia.Filial_Para_Nome)
+                Transferencia.Controlador_Saida_Transferencia.Detalhes_Filial_Para.Selecao_Concluida(2)
+                Assert.Equal(2, Transferencia.Controlador_Saida_Transferencia.Linha.Ordem_Filial_Para)
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Filiais", {New S9_Classe_Dados.Filiais With {.Ordem = 2, .Codigo = "002", .Nome = "Filial Dois"}}}})
+    End Sub
+
 End Class

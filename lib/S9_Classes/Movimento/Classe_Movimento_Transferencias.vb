@@ -64,12 +64,14 @@ Public Class Classe_Movimento_Transferencias
         End Get
     End Property
 
-    ''' <summary>A new pending transfer from the current branch.</summary>
+    ''' <summary>A new pending transfer from the current branch, to no branch yet, with no entry operation.</summary>
     Public Overrides Sub Nova_Linha()
         MyBase.Nova_Linha()
         Linha.Situacao = Codigo(Enumerador.Situacao_Transferencia.Pendente)
         Linha.Tipo_Transferencia = Codigo(Enumerador.Tipo_Transferencia.Filial)
         Linha.Mostrar_Preco = True
+        Detalhes_Filial_Para.Valor_Salvar = Nothing
+        Detalhe_Operacao_Entrada.Valor_Salvar = Nothing
     End Sub
 
     ''' <summary>Reads the transfer of the movement, a new one when it has none.</summary>

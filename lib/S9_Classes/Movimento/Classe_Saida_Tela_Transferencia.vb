@@ -126,12 +126,13 @@ Public Class Classe_Saida_Tela_Transferencia
         End Get
     End Property
 
-    ''' <summary>A new movement with a new pending transfer.</summary>
+    ''' <summary>A new movement with a new pending transfer, with the entry operation of the settings.</summary>
     Public Overrides Sub Nova_Linha()
         MyBase.Nova_Linha()
         _Controlador_Saida_Transferencia.Nova_Linha()
         Codigo_Cli_For = "" : Nome_Cli_For = ""
         Ordem_Operacao = 0 : Codigo_Operacao = "" : Nome_Operacao = ""
+        _Controlador_Saida_Transferencia.Detalhe_Operacao_Entrada.Valor_Salvar = Controlador_Configuracao.ORDEM_OPERACAO_ENTRADA
     End Sub
 
     ''' <summary>
