@@ -61,4 +61,38 @@ Public Class ProdServ_Abas_Testes
                            End Sub)
     End Sub
 
+    ''' <summary>
+    ''' The price calculation tab: list price 10,00, supplier discount 5 %, IPI 10 % and ICMS 18 % typed in its boxes reach the cost
+    ''' assistant where their bindings lead and Calcular shows the cost 8,74 in the cost box; "sobre o preço de venda" chosen in the
+    ''' type list and 12,49 typed as the sale price leave a profit of 3,75 in the value the type change re-reads, and the save writes
+    ''' them with the product (Gravar_Linha writes the assistant so; as a whole it names the photos' WPF images, not loaded here).
+    ''' </summary>
+    <Fact>
+    Public Sub Aba_de_calculo_de_preco_leva_o_digitado_ao_assistente_e_grava_com_o_produto()
+        Dim Caixa = Function(Nome As String, Propriedade As String) Campos_Ligados_Testes.Caminho("UC_ProdServ_Calculo_Preco_Custo", Nome, Propriedade)
+        Dim Gravacao = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Cadastro As New Classe_ProdServ
+                Cadastro.Acha1("P1", False)
+                For Each Digitado In {("Combo_Preco_Lista_Compra", 10D), ("Combo_Desc_Fornecedor_Compra", 5D), ("Combo_IPI_Compra", 10D), ("Combo_ICMS_Normal_Compra", 18D)}
+                    Campos_Ligados_Testes.Escrever(Cadastro, Caixa(Digitado.Item1, "Text"), Digitado.Item2)
+                Next
+                Cadastro.Controlador_Custo.Calcular()
+                Assert.Equal(8.74D, Campos_Ligados_Testes.Ler(Cadastro, Caixa("Combo_Preco_Total_Compra", "Text")))
+
+                Dim Tipos = GetType(S9_Ambiente.Enumerador.Prod_Serv_Assis_Custo_Tipo_Calculo).Assembly.GetType("S9_Ambiente.Enumerador." & Caixa("Combo_Tipo_Calculo", "Tipo_Enum").Split(":"c).Last().TrimEnd("}"c))
+                Dim Venda = JaltaRio_Funcoes.Ex_Enumeradores.Listar(Of Object)(Tipos).Single(Function(T) T.Nome = "CALCULAR SOBRE PRECO VENDA")
+                Campos_Ligados_Testes.Escrever(Cadastro, Caixa("Combo_Tipo_Calculo", "SelectedValue"), Campos_Ligados_Testes.Ler(Venda, Caixa("Combo_Tipo_Calculo", "SelectedValuePath")))
+                Campos_Ligados_Testes.Escrever(Cadastro, Caixa("Venda_Preco_Calculado_Local", "Valor"), 12.49D)
+                Cadastro.Controlador_Custo.Calcular()
+                Assert.Equal(False, Campos_Ligados_Testes.Ler(Cadastro, Caixa("Combo_Lucro_Sobre_Custo", "SelectedValue")))
+                Assert.Equal(3.75D, Campos_Ligados_Testes.Ler(Cadastro, Caixa("TextBlock_Valor_Venda_Secundario", "Text")))
+                Cadastro.Controlador_Custo.Gravar(Cadastro.Linha.Ordem)
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Prod_Serv", {New Prod_Serv With {.Ordem = 5, .Codigo = "P1", .Nome = "Produto 1"}}}})
+
+        Dim Gravado = Gravacao.Inserida("Prod_Serv_Assis_Custo")
+        Assert.Equal({5D, 10D, 8.74D, 12.49D, 30.02D}, {"Ordem_Prod_Serv", "Compra_Preco_Lista", "Compra_Preco_Total", "Venda_Preco_Calculado", "Lucro_Percentual"}.Select(Function(C) CDec(Gravado(C))))
+        Assert.Equal("0", Gravado("Tipo_Calculo"))
+    End Sub
+
 End Class
