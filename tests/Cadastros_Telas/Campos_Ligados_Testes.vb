@@ -41,7 +41,8 @@ Public Class Campos_Ligados_Testes
     ''' searches, the purchase orders' settings, the sent e-mails, a tax class's related operations, the receipt of several
     ''' accounts, the sales goals, message folders, bank slips, delivery address, my list, fiscal document popups and a
     ''' carrier's authorised document, the account book closing's and the transfer's settings, the sale's operation swap,
-    ''' and others.
+    ''' the cash movement's totals and the product boxes the handlers re-read (the item header's, the consignment and movement
+    ''' searches', the components launch's), and others.
     ''' </summary>
     <Fact>
     Public Sub Controles_Ligados_A_Membros_Do_Controlador()
@@ -116,6 +117,11 @@ Public Class Campos_Ligados_Testes
         Ligados("Tela_Conta_Caderno_Fecha_Conta_Configuracoes", GetType(Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2), "", "Plano_Contas3_Busca", "Operacao_Saida_Busca", "Busca_Conta_Bancaria")
         Ligados("Tela_Transferencia_Entre_Filiais_Configuracoes", GetType(Classe_Saida_Tela_Transferencia), "", "Operacao_Saida_Busca", "Operacao_Entrada_Busca")
         Ligados("OperationSwapControl", GetType(S9_Utilitarios_Dados.Detalhes_Sub_Tabela(Of S9_Classe_Dados.Operacoes)), "Detalhe_Operacao.", "JaltaRioTextBox_Operacao", "Operacao_Nome")
+        Ligados("Tela_Caixa_Movimento_v2", GetType(Classe_Movimento_Caixa_v2), "", "Valor_Total_Adicionado", "Valor_Total_Retirado")
+        Ligados("UC_Movimento_Prod_Serv_Cabecalho", GetType(Classe_Movimento_Item), "", "Busca_ProdServ")
+        Assert.Equal("Detalhe_Prod_Serv_Busca.Codigo", Caminho("UC_Consignacao_Busca", "Produto", "Text"))
+        Assert.Equal("Detalhe_Prod_Serv.Codigo", Caminho("UC_Movimento_Busca", "Busca_Prod_Serv", "Text"))
+        Assert.Equal("Detalhe_Produto.Codigo", Caminho("ComponentLaunchScreen", "Busca_Produto", "Text"))
     End Sub
 
     ''' <summary>

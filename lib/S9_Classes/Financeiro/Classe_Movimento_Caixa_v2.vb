@@ -154,6 +154,20 @@ Public Class Classe_Movimento_Caixa_v2
         End Get
     End Property
 
+    ''' <summary>What the cheques and cards added put in the register (the screen's total added).</summary>
+    Public ReadOnly Property Valor_Total_Adicionado As Decimal
+        Get
+            Return Abas.OfType(Of Classe_Caixa_Movimento_v2.Controlador_Aba_Contas)().Sum(Function(A) A.Valor_Adicionar)
+        End Get
+    End Property
+
+    ''' <summary>What the cheques and cards taken out take from the register (the screen's total withdrawn).</summary>
+    Public ReadOnly Property Valor_Total_Retirado As Decimal
+        Get
+            Return Abas.OfType(Of Classe_Caixa_Movimento_v2.Controlador_Aba_Contas)().Sum(Function(A) A.Valor_Remover)
+        End Get
+    End Property
+
     ''' <summary>Empties every tab and the description, for a new movement.</summary>
     Public Sub Limpar_Valores()
         For Each Aba In Abas
@@ -162,6 +176,7 @@ Public Class Classe_Movimento_Caixa_v2
         Descricao = ""
         Zerar_Aba_Parcelamento = False
         Atualizar_Saldo_Parcelado()
+        Envia_Propriedade_Alterada("")
     End Sub
 
     ''' <summary>
