@@ -641,7 +641,8 @@ Partial Public MustInherit Class UC_Movimento_Prod_Serv_Cabecalho
 
     ''' <summary>
     ''' After an item was added (Adicionou_Na_Lista) or edited: the new item takes the screen's
-    ''' defaults, the fields are cleared and the product field gets the focus.
+    ''' defaults, the fields are cleared, the product field gets the focus and the header goes back to adding
+    ''' (Mudando_Para_Adicionando).
     ''' </summary>
     Protected Overridable Async Function Concluir_Adicionar(Adicionou_Na_Lista As Boolean, Linha_Edicao As Movimento_Item) As Task
         Await Task.Yield()
@@ -656,6 +657,7 @@ Partial Public MustInherit Class UC_Movimento_Prod_Serv_Cabecalho
         Busca_ProdServ.Text = ""
         Busca_ProdServ.Mensagem_Erro = ""
         Busca_ProdServ.Focus()
+        Await Mudando_Para_Adicionando()
     End Function
 
     ''' <summary>Runs when the header goes back to entering a new item (the fiscal screens check their printer).</summary>

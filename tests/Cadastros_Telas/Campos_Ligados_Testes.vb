@@ -119,6 +119,8 @@ Public Class Campos_Ligados_Testes
         Ligados("OperationSwapControl", GetType(S9_Utilitarios_Dados.Detalhes_Sub_Tabela(Of S9_Classe_Dados.Operacoes)), "Detalhe_Operacao.", "JaltaRioTextBox_Operacao", "Operacao_Nome")
         Ligados("Tela_Caixa_Movimento_v2", GetType(Classe_Movimento_Caixa_v2), "", "Valor_Total_Adicionado", "Valor_Total_Retirado")
         Ligados("UC_Movimento_Prod_Serv_Cabecalho", GetType(Classe_Movimento_Item), "", "Busca_ProdServ")
+        Ligados("uc_movimento_busca_filtro_basico", GetType(Classe_Movimento), "", "Observacao", "Valor")
+        Ligados("UC_ProdServ_Busca_Avancada_Filtro_Consulta_1", GetType(Classe_ProdServ_Pesquisa_Avancada), "", "Observacao")
         Assert.Equal("Detalhe_Prod_Serv_Busca.Codigo", Caminho("UC_Consignacao_Busca", "Produto", "Text"))
         Assert.Equal("Detalhe_Prod_Serv.Codigo", Caminho("UC_Movimento_Busca", "Busca_Prod_Serv", "Text"))
         Assert.Equal("Detalhe_Produto.Codigo", Caminho("ComponentLaunchScreen", "Busca_Produto", "Text"))

@@ -51,4 +51,22 @@ Public Class Filtros_Movimento_Testes
         Assert.Equal({4}, Troca.Filtrar(Vendas, "").Select(Function(M) M.Ordem_Movimento))
     End Sub
 
+    <Fact>
+    Public Sub Busca_Aplica_Observacao_E_Valor_Do_Movimento()
+        Dim Pesquisas = {1, 2}.Select(Function(O) New View_Movimento_Pesquisa With {.Ordem_Movimento = O, .Entrada_Saida = "S", .Tipo = "VND"}).ToList().AsQueryable()
+        Dim Movimentos = {New Movimento With {.Ordem = 1, .Observacao = "entregar urgente", .Preco_Final_Somado = 35D},
+                          New Movimento With {.Ordem = 2, .Observacao = "", .Preco_Final_Somado = 20D}}.AsQueryable()
+        Dim Ordens = Function(F As Classe_Configuracoes_Filtros_Movimento) F.Filtrar(Pesquisas, "", Nothing, Nothing, Movimentos).Select(Function(M) M.Ordem_Movimento).ToArray()
+
+        Dim Filtrado = Filtro()
+        Assert.Equal({1, 2}, Ordens(Filtrado))
+        Filtrado.Observacao = "urgente"
+        Assert.Equal({1}, Ordens(Filtrado))
+        Filtrado.Observacao = "nada"
+        Assert.Empty(Ordens(Filtrado))
+        Filtrado.Observacao = ""
+        Filtrado.Valor = 35D
+        Assert.Equal({1}, Ordens(Filtrado))
+    End Sub
+
 End Class

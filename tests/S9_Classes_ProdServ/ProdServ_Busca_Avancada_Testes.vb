@@ -16,4 +16,18 @@ Public Class ProdServ_Busca_Avancada_Testes
         Assert.Equal("Serviços", Lista.Single(Function(E) CStr(E.Codigo) = Servico).Nome)
     End Sub
 
+    <Fact>
+    Public Sub Busca_avancada_aplica_a_observacao_do_filtro()
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                                Dim Busca As New Classe_ProdServ_Pesquisa_Avancada
+                                                                Busca.Inicializar(Tipo_Busca_Avancada_Prod_Serv.TipoConsulta1, "", True)
+                                                                Busca.Controlador_Filtro_Busca_Avancada.Observacao = "urgente"
+                                                                Busca.Pesquisar("")
+                                                            End Sub)
+        Dim Busca_Itens = Servidor.Comandos.FindLastIndex(Function(C) C.Contains("FROM [dbo].[Prod_Serv]"))
+
+        Assert.Contains("[Observacao] LIKE", Servidor.Comandos(Busca_Itens))
+        Assert.Contains("%urgente%", Servidor.Valores(Busca_Itens).Values)
+    End Sub
+
 End Class

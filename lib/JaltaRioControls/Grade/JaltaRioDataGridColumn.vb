@@ -1488,7 +1488,8 @@ Public Class JaltaRioDataGridColumn
     Protected Overrides Function GenerateEditingElement(cell As DataGridCell, dataItem As Object) As FrameworkElement
         If IsReadOnly OrElse (Binding Is Nothing AndAlso String.IsNullOrEmpty(CellEditingTemplateTextBoxPath)) Then Return GenerateElement(cell, dataItem)
 
-        Dim Caixa As New TextBox With {.TextAlignment = Alinhamento_Texto(), .Padding = Padding, .MaxLength = MaxLength, .BorderThickness = New Thickness(0)}
+        Dim Caixa = Gerar_Caixa_Edicao()
+        Caixa.TextAlignment = Alinhamento_Texto() : Caixa.Padding = Padding : Caixa.MaxLength = MaxLength : Caixa.BorderThickness = New Thickness(0)
         If String.Equals(Capitalizacao, "Maiusculas", StringComparison.OrdinalIgnoreCase) Then Caixa.CharacterCasing = CharacterCasing.Upper
         Aplicar_Fonte(Caixa)
         If EditingElementStyle IsNot Nothing Then Caixa.Style = EditingElementStyle
@@ -1499,6 +1500,11 @@ Public Class JaltaRioDataGridColumn
         End If
         Preparar_Elemento(Caixa)
         Return Caixa
+    End Function
+
+    ''' <summary>The box a cell is edited in.</summary>
+    Protected Overridable Function Gerar_Caixa_Edicao() As TextBox
+        Return New TextBox
     End Function
 
     Protected Overrides Function PrepareCellForEdit(editingElement As FrameworkElement, editingEventArgs As RoutedEventArgs) As Object

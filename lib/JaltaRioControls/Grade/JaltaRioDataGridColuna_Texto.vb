@@ -19,4 +19,9 @@ Public Class JaltaRioDataGridColuna_Texto
         Return TextAlignment
     End Function
 
+    ''' <summary>The cell is edited in a JaltaRioTextBox (the screens read the editing element as one).</summary>
+    Protected Overrides Function Gerar_Caixa_Edicao() As TextBox
+        Return New JaltaRioTextBox
+    End Function
+
 End Class

@@ -107,6 +107,16 @@ Public Class Classe_ProdServ_Filtros_Avancados
         End Set
     End Property
 
+    ''' <summary>Text the items' observation must hold (empty: any).</summary>
+    Public Property Observacao As String
+        Get
+            Return Valor_Campo_Tipado("Observacao", "")
+        End Get
+        Set(value As String)
+            Valor_Campo("Observacao") = value
+        End Set
+    End Property
+
     ''' <summary>Back to the default filters: products and services of every kind and industry, 20 a page.</summary>
     Public Overrides Sub Limpar_Propriedades()
         MyBase.Limpar_Propriedades()
@@ -115,6 +125,7 @@ Public Class Classe_ProdServ_Filtros_Avancados
         Quantidade_Exibicao = Quantidades_Exibicao.item_20
         Mostrar_Sem_Estoque = True
         Permitir_Fracionamento = False
+        Observacao = ""
         Detalhe_Fabricante.Inicializar()
     End Sub
 

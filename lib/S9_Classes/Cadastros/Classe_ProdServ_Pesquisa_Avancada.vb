@@ -154,6 +154,8 @@ Public Class Classe_ProdServ_Pesquisa_Avancada
         End If
         Dim Fabricante = If(IsNumeric(Filtro.Detalhe_Fabricante.Valor_Salvar), CInt(Filtro.Detalhe_Fabricante.Valor_Salvar), 0)
         If Fabricante <> 0 Then Consulta = Consulta.Where(Function(P) P.Ordem_Fabricante = Fabricante)
+        Dim Observacao = If(Filtro.Observacao, "").Trim()
+        If Observacao <> "" Then Consulta = Consulta.Where(Function(P) P.Observacao.Contains(Observacao))
         If Ordem_Pai_Similar <> 0 Then
             Dim Pai = Ordem_Pai_Similar
             Dim Similares = Contexto_Pesquisa.Set(Of Prod_Serv_Similares)().Where(Function(S) S.Ordem_Prod_Serv = Pai).Select(Function(S) S.Ordem_Prod_Serv_Similar)

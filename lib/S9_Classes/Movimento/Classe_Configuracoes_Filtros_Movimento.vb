@@ -97,17 +97,19 @@ Public Class Classe_Configuracoes_Filtros_Movimento
         For Each Tipo In Tipos_Operacao_Saida.Keys.Concat({"Ajuste_Estoque", "Gratis", "Entrega_VEF", "Outros"})
             CallByName(Me, "Tipo_Operacao_" & Tipo, CallType.Set, True)
         Next
+        Observacao = "" : Valor = 0
         Detalhe_1 = "" : Detalhe_2 = "" : Detalhe_3 = "" : Detalhe_4 = "" : Detalhe_5 = "" : Detalhe_6 = "" : Detalhe_7 = "" : Detalhe_8 = ""
     End Sub
 
     ''' <summary>
     ''' The movements of the search that meet the filters: Texto matches the number, the person's code
     ''' or name. The product filter reads the movements' items (Itens), the fiscal document filters their
-    ''' documents (Documentos).
+    ''' documents (Documentos), the observation and value filters the movements themselves (Movimentos).
     ''' </summary>
     Public Function Filtrar(Consulta As IQueryable(Of View_Movimento_Pesquisa), Texto As String,
                             Optional Itens As IQueryable(Of View_Movimento_Prod_Serv) = Nothing,
-                            Optional Documentos As IQueryable(Of Movimento_Documentos_Fiscais) = Nothing) As IQueryable(Of View_Movimento_Pesquisa)
+                            Optional Documentos As IQueryable(Of Movimento_Documentos_Fiscais) = Nothing,
+                            Optional Movimentos As IQueryable(Of Movimento) = Nothing) As IQueryable(Of View_Movimento_Pesquisa)
         If Not String.IsNullOrWhiteSpace(Texto) Then
             Dim T = Texto.Trim
             Consulta = Consulta.Where(Function(M) M.Numero = T OrElse M.Codigo = T OrElse M.Nome.Contains(T))
@@ -142,6 +144,9 @@ Public Class Classe_Configuracoes_Filtros_Movimento
             Consulta = Consulta.Where(Function(M) Itens.Any(Function(I) I.Ordem_Movimento = M.Ordem_Movimento AndAlso Not I.Linha_Excluida AndAlso If(I.Ordem_Prod_Serv, 0) = Produto AndAlso
                                                                 (Cor = 0 OrElse I.Ordem_Cor = Cor) AndAlso (Tamanho = 0 OrElse I.Ordem_Tamanho = Tamanho)))
         End If
+        Dim Texto_Observacao = If(Observacao, "").Trim, Valor_Movimento = Valor
+        If Texto_Observacao <> "" AndAlso Movimentos IsNot Nothing Then Consulta = Consulta.Where(Function(M) Movimentos.Any(Function(Mv) Mv.Ordem = M.Ordem_Movimento AndAlso Mv.Observacao.Contains(Texto_Observacao)))
+        If Valor_Movimento <> 0 AndAlso Movimentos IsNot Nothing Then Consulta = Consulta.Where(Function(M) Movimentos.Any(Function(Mv) Mv.Ordem = M.Ordem_Movimento AndAlso Mv.Preco_Final_Somado = Valor_Movimento))
         If Documentos IsNot Nothing AndAlso (Somente_NFe_NFCe_Cupom_Fiscal OrElse Somente_Nota_Ao_Consumidor) Then
             Dim Modelos = If(Somente_Nota_Ao_Consumidor, {Classe_Movimento_Documentos_Fiscais.Modelo_Nota_Consumidor}, {"55", "65", Classe_Movimento_Documentos_Fiscais.Modelo_Cupom_Fiscal}).ToList()
             Consulta = Consulta.Where(Function(M) Documentos.Any(Function(D) D.Ordem_Movimento = M.Ordem_Movimento AndAlso Modelos.Contains(D.Modelo)))
@@ -182,6 +187,26 @@ Public Class Classe_Configuracoes_Filtros_Movimento
             Return Ler_Data()
         End Get
         Set(value As Date?)
+            Gravar(value)
+        End Set
+    End Property
+
+    ''' <summary>Text the movement's observation must hold (empty: any).</summary>
+    Public Property Observacao As String
+        Get
+            Return Ler("")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    ''' <summary>The movement's total (Preco_Final_Somado; 0: any).</summary>
+    Public Property Valor As Decimal
+        Get
+            Return Ler(0D)
+        End Get
+        Set(value As Decimal)
             Gravar(value)
         End Set
     End Property

@@ -388,7 +388,7 @@ Public MustInherit Class Classe_Movimento
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
         Dim Tipo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Entrada_Saida_Enum))
         Dim Consulta = Contexto_Pesquisa.Set(Of View_Movimento_Pesquisa)().Where(Function(M) M.Entrada_Saida = Tipo)
-        Return Controlador_Filtros.Filtrar(Consulta, _Texto_Pesquisa, Contexto_Pesquisa.Set(Of View_Movimento_Prod_Serv)(), Contexto_Pesquisa.Set(Of Movimento_Documentos_Fiscais)()).OrderByDescending(Function(M) M.Data).ThenByDescending(Function(M) M.Ordem_Movimento)
+        Return Controlador_Filtros.Filtrar(Consulta, _Texto_Pesquisa, Contexto_Pesquisa.Set(Of View_Movimento_Prod_Serv)(), Contexto_Pesquisa.Set(Of Movimento_Documentos_Fiscais)(), Contexto_Pesquisa.Set(Of Movimento)()).OrderByDescending(Function(M) M.Data).ThenByDescending(Function(M) M.Ordem_Movimento)
     End Function
 #End Region
 
