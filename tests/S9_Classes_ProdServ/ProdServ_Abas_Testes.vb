@@ -77,8 +77,10 @@ Public Class ProdServ_Abas_Testes
                 For Each Digitado In {("Combo_Preco_Lista_Compra", 10D), ("Combo_Desc_Fornecedor_Compra", 5D), ("Combo_IPI_Compra", 10D), ("Combo_ICMS_Normal_Compra", 18D)}
                     Campos_Ligados_Testes.Escrever(Cadastro, Caixa(Digitado.Item1, "Text"), Digitado.Item2)
                 Next
+                Campos_Ligados_Testes.Escrever(Cadastro, Caixa("Perc_Lucro", "Valor"), 30D)
                 Cadastro.Controlador_Custo.Calcular()
                 Assert.Equal(8.74D, Campos_Ligados_Testes.Ler(Cadastro, Caixa("Combo_Preco_Total_Compra", "Text")))
+                Assert.Equal(12.49D, Campos_Ligados_Testes.Ler(Cadastro, Caixa("Combo_Preco_Total_Venda", "Text")))
 
                 Dim Tipos = GetType(S9_Ambiente.Enumerador.Prod_Serv_Assis_Custo_Tipo_Calculo).Assembly.GetType("S9_Ambiente.Enumerador." & Caixa("Combo_Tipo_Calculo", "Tipo_Enum").Split(":"c).Last().TrimEnd("}"c))
                 Dim Venda = JaltaRio_Funcoes.Ex_Enumeradores.Listar(Of Object)(Tipos).Single(Function(T) T.Nome = "CALCULAR SOBRE PRECO VENDA")

@@ -796,6 +796,7 @@ Public Class Classe_ProdServ
         Get
             Dim Ordem = If(Linha Is Nothing, 0, Linha.Ordem)
             If _Controlador_Custo Is Nothing OrElse _Controlador_Custo.Ordem_Prod_Serv <> Ordem Then _Controlador_Custo = New Classe_Prod_Serv_Assistente_Custo(Ordem)
+            _Controlador_Custo.Produto = Linha
             Return _Controlador_Custo
         End Get
     End Property

@@ -38,7 +38,11 @@ Public Class Classe_Prod_Serv_Assistente_Custo
         Gravar_Linha()
     End Sub
 
+    ''' <summary>The product of the tab, whose profit rate (Perc_Lucro, the tab's profit box) a calculation over the cost applies.</summary>
+    Public Property Produto As Prod_Serv
+
     Public Sub Calcular()
+        If Produto IsNot Nothing AndAlso Linha.Tipo_Calculo <> CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Prod_Serv_Assis_Custo_Tipo_Calculo.CALCULAR_SOBRE_PRECO_VENDA)) Then Linha.Lucro_Percentual = Produto.Perc_Lucro
         Calcular_Linha(Linha)
         Envia_Propriedade_Alterada("Linha")
     End Sub
