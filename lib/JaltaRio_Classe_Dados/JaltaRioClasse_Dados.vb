@@ -203,8 +203,8 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
     ''' read with it; Novo_Contexto reads it in a fresh context, dropping unsaved changes.
     ''' Returns False, with no current row, when none is found; a new row not yet written that meets the
     ''' condition by what was typed into it (a code that finds nothing) then stays current, in its context, to be
-    ''' written under it; a stored row that meets it only by what was typed over it gives what was typed to a new row
-    ''' instead, and is left as stored.
+    ''' written under it (for a register's code box, Acha1_Codigo, a stored row that meets it only by what was typed over
+    ''' it also gives what was typed to a new row instead, and is left as stored).
     ''' </summary>
     Public Overridable Function Acha1(Condicao As Expression(Of Func(Of Entidade, Boolean)), Optional Incluir As String() = Nothing, Optional Novo_Contexto As Boolean = False) As Boolean
         Dim Situacao_Anterior = Situacao_Linha
@@ -214,7 +214,7 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
         ' A stored row: the row as stored and what was typed over it, read before its context is dropped (its changes not
         ' detected, as the search does not detect them).
         Dim Guardada As Entidade = Nothing, Digitados As New Dictionary(Of String, Object), Entrada As ObjectStateEntry = Nothing
-        If Nova Is Nothing AndAlso _Linha IsNot Nothing AndAlso _Contexto_Linha IsNot Nothing AndAlso DirectCast(_Contexto_Linha, IObjectContextAdapter).ObjectContext.ObjectStateManager.TryGetObjectStateEntry(_Linha, Entrada) AndAlso Entrada.State <> EntityState.Added Then
+        If _Codigo_Digitado AndAlso Nova Is Nothing AndAlso _Linha IsNot Nothing AndAlso _Contexto_Linha IsNot Nothing AndAlso DirectCast(_Contexto_Linha, IObjectContextAdapter).ObjectContext.ObjectStateManager.TryGetObjectStateEntry(_Linha, Entrada) AndAlso Entrada.State <> EntityState.Added Then
             Guardada = New Entidade
             For Campo = 0 To Entrada.OriginalValues.FieldCount - 1
                 Dim Propriedade = GetType(Entidade).GetProperty(Entrada.OriginalValues.GetName(Campo))
@@ -266,6 +266,21 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
             Voltar_Contexto_Nova(Contexto_Nova)
             Situacao_Linha = Situacao_Anterior
             Throw
+        End Try
+    End Function
+
+    Private _Codigo_Digitado As Boolean
+
+    ''' <summary>
+    ''' Acha1 for a register's code box: a code no row has, typed over a stored row, becomes a new row under that code, and
+    ''' the stored row is left as stored.
+    ''' </summary>
+    Protected Function Acha1_Codigo(Condicao As Expression(Of Func(Of Entidade, Boolean)), Incluir As String(), Novo_Contexto As Boolean) As Boolean
+        _Codigo_Digitado = True
+        Try
+            Return Acha1(Condicao, Incluir, Novo_Contexto)
+        Finally
+            _Codigo_Digitado = False
         End Try
     End Function
 

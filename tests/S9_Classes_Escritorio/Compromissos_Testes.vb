@@ -71,6 +71,7 @@ Public Class Compromissos_Testes
     <Fact>
     Public Sub Compromisso_Novo_Vem_Na_Meia_Hora_Do_Relogio_No_Dia_Mostrado()
         Dim Compromissos As Classe_Compromissos = Nothing
+        Dim Antes = Date.Now
         Consultas_Traduzidas_Testes.Servidor(Sub()
                                                  Compromissos = New Classe_Compromissos With {.Data_Selecionada = #3/10/2026#}
                                                  Compromissos.Nova_Linha()
@@ -79,7 +80,7 @@ Public Class Compromissos_Testes
 
         Assert.Equal(#3/10/2026#, Inicio.Date)
         Assert.Equal(0, Inicio.Minute Mod 30)
-        Assert.InRange(Date.Now.TimeOfDay - Inicio.TimeOfDay, TimeSpan.Zero, TimeSpan.FromMinutes(30))
+        Assert.InRange(Inicio.TimeOfDay, Antes.TimeOfDay - TimeSpan.FromMinutes(30), Date.Now.TimeOfDay)
     End Sub
 
     <Fact>

@@ -125,7 +125,7 @@ Public MustInherit Class Classe_Frete
         Else
             Dim Codigo = Convert.ToString(Valor).Trim()
             If Codigo = "" OrElse Codigo = "0" Then Return False
-            Achou = Acha1(Function(F) F.Codigo = Codigo AndAlso F.Tipo_Transporte = Tipo, {"Frete_Estado.Frete_Peso"}, Novo_Contexto)
+            Achou = Acha1_Codigo(Function(F) F.Codigo = Codigo AndAlso F.Tipo_Transporte = Tipo, {"Frete_Estado.Frete_Peso"}, Novo_Contexto)
         End If
         Return Achou
     End Function

@@ -45,7 +45,7 @@ Public MustInherit Class Classe_Financeiro_Cadastro_Base(Of T As {Class, New})
     Public Overloads Function Acha1(Valor_Localizar As Object, Usar_Ordem As Boolean) As Boolean
         If Valor_Localizar Is Nothing OrElse CStr(Valor_Localizar).Trim() = "" Then Return False
         If Usar_Ordem AndAlso Not IsNumeric(Valor_Localizar) Then Return False
-        Return Acha1(Igual(If(Usar_Ordem, "Ordem", "Codigo"), Valor_Localizar), Nothing, True)
+        Return Acha1_Codigo(Igual(If(Usar_Ordem, "Ordem", "Codigo"), Valor_Localizar), Nothing, True)
     End Function
 
     ''' <summary>As Acha1(Valor, Usar_Ordem); Volta_Primeira_Aba is the screen's concern.</summary>
