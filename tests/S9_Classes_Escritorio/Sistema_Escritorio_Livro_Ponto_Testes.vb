@@ -24,4 +24,25 @@ Public Class Sistema_Escritorio_Livro_Ponto_Testes
         Assert.False(Classe_Login.Senha_Confere("", "ponto123"))
     End Sub
 
+    <Fact>
+    Public Sub Outro_Dia_Sem_Registro_Grava_Uma_Linha_Do_Funcionario()
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {{"Livro_Ponto", {New Livro_Ponto With {.Ordem = 7, .Ordem_Funcionario = 5, .Ordem_Filial = 3, .Data = #3/10/2026#, .Entrada_Manha = "08:00"}}}}
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                                S9_Ambiente.Ambiente.Banco_Dados.Base_OffLine = True
+                                                                Dim Ponto As New Classe_Livro_Ponto("A")
+                                                                S9_Ambiente.Ambiente.Banco_Dados.Base_OffLine = False
+                                                                Ponto.Detalhe_Funcionario.Desabilita_Buscas = True
+                                                                Ponto.Detalhe_Funcionario.Valor_Salvar = 5
+                                                                Ponto.Linha = New Livro_Ponto With {.Data = #3/10/2026#}
+                                                                Ponto.Pesquisar()
+                                                                Ponto.Linha.Data = #3/11/2026#
+                                                                Linhas.Clear()
+                                                                Ponto.Pesquisar()
+                                                                Ponto.Linha.Entrada_Manha = "09:00"
+                                                                Ponto.Gravar_Linha(False)
+                                                            End Sub, Linhas)
+        Assert.Equal(5, Servidor.Inserida("Livro_Ponto")("Ordem_Funcionario"))
+        Assert.Single(Servidor.Comandos, Function(C) C.StartsWith("INSERT [dbo].[Livro_Ponto]("))
+    End Sub
+
 End Class
