@@ -42,7 +42,7 @@ Public Class Classe_Prod_Serv_Assistente_Custo
     Public Property Produto As Prod_Serv
 
     Public Sub Calcular()
-        If Produto IsNot Nothing AndAlso Linha.Tipo_Calculo <> CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Prod_Serv_Assis_Custo_Tipo_Calculo.CALCULAR_SOBRE_PRECO_VENDA)) Then Linha.Lucro_Percentual = Produto.Perc_Lucro
+        If Produto IsNot Nothing AndAlso Not Sobre_Preco_Venda(Linha) Then Linha.Lucro_Percentual = Produto.Perc_Lucro
         Calcular_Linha(Linha)
         Envia_Propriedade_Alterada("Linha")
     End Sub
@@ -68,7 +68,7 @@ Public Class Classe_Prod_Serv_Assistente_Custo
         L.Compra_Preco_Total = Math.Round(Custo, 2)
 
         Dim Impostos = L.Venda_ICMS_Percentual + L.Venda_Simples_Percentual + L.Venda_IPI_Percentual + L.Venda_Frete_Percentual + L.Venda_Outras_Despesas_Percentual
-        Dim Sobre_Venda = L.Tipo_Calculo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Prod_Serv_Assis_Custo_Tipo_Calculo.CALCULAR_SOBRE_PRECO_VENDA))
+        Dim Sobre_Venda = Sobre_Preco_Venda(L)
         If Not Sobre_Venda Then
             Dim Divisor = 1D - (Impostos + If(L.Lucro_Sobre_Custo, 0D, L.Lucro_Percentual)) / 100D
             If Divisor <= 0D Then Throw New Exception("A soma dos percentuais de venda e do lucro deve ser menor que 100%.")
@@ -86,6 +86,11 @@ Public Class Classe_Prod_Serv_Assistente_Custo
             L.Lucro_Percentual = If(Referencia = 0D, 0D, Math.Round(L.Venda_Lucro_Valor / Referencia * 100D, 2))
         End If
     End Sub
+
+    ''' <summary>Whether the assistant calculates over the sale price (the price given, the profit found) rather than over the cost.</summary>
+    Private Shared Function Sobre_Preco_Venda(L As Prod_Serv_Assis_Custo) As Boolean
+        Return L.Tipo_Calculo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Prod_Serv_Assis_Custo_Tipo_Calculo.CALCULAR_SOBRE_PRECO_VENDA))
+    End Function
 
     ''' <summary>The ICMS ST is typed by hand: its MVA, rate and reduction no longer calculate it.</summary>
     Public Sub Limpar_Calculo_ICMS()
