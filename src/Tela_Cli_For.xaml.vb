@@ -563,7 +563,7 @@ Partial Public Class Tela_Cli_For
         Else
 
             'Localiza
-            Call Me._Controlador_Cli_For.Acha1(Function(A) A.Codigo = CStr(Valor_Localizar))
+            Call Me._Controlador_Cli_For.Acha1_Codigo(CStr(Valor_Localizar))
 
             'Verifica a ordem e carrega os controladores secundarios
             Call Me.Cli_For_Sincronizar_Dados_Secundarios()

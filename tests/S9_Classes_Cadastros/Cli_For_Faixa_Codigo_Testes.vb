@@ -26,4 +26,18 @@ Public Class Cli_For_Faixa_Codigo_Testes
                                              End Sub)
     End Sub
 
+    ''' <summary>The register's code box: a code no customer has, typed over a loaded one, is a new customer under it.</summary>
+    <Fact>
+    Public Sub Codigo_Livre_Digitado_Sobre_O_Cliente_Carregado_Vira_Novo_Cliente()
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {{"Cli_For", {New S9_Classe_Dados.Cli_For With {.Ordem = 77, .Codigo = "77", .Nome = "Cliente 77"}}}}
+        Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                 Dim Cliente As New Classe_Cli_For
+                                                 Assert.True(Cliente.Acha1_Codigo("77"))
+                                                 Cliente.Linha.Codigo = "999"
+                                                 Linhas.Clear() ' no customer has 999
+                                                 Assert.False(Cliente.Acha1_Codigo("999"))
+                                                 Assert.Equal({"0", "999"}, {CStr(Cliente.Linha.Ordem), Cliente.Linha.Codigo})
+                                             End Sub, Linhas)
+    End Sub
+
 End Class

@@ -59,4 +59,18 @@ Public Class Funcionarios_Permissoes_Testes
         Assert.Equal(Guardada, Controlador.Linha.Senha)
     End Sub
 
+    ''' <summary>The register's code box: a code no employee has, typed over a loaded one, is a new employee under it.</summary>
+    <Fact>
+    Public Sub Codigo_Livre_Digitado_Sobre_O_Funcionario_Carregado_Vira_Novo_Funcionario()
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {{"Funcionarios", {New S9_Classe_Dados.Funcionarios With {.Ordem = 50, .Codigo = "50", .Nome = "Ana"}}}}
+        Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                 Dim Controlador As New Classe_Funcionarios(False, False)
+                                                 Assert.True(Controlador.Acha1(50, True, False))
+                                                 Controlador.Linha.Codigo = "999"
+                                                 Linhas.Clear() ' no employee has 999
+                                                 Assert.False(Controlador.Acha1(999, True, False))
+                                                 Assert.Equal({"0", "999"}, {CStr(Controlador.Linha.Ordem), Controlador.Linha.Codigo})
+                                             End Sub, Linhas)
+    End Sub
+
 End Class

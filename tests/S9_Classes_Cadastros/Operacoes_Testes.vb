@@ -54,4 +54,18 @@ Public Class Operacoes_Testes
         Assert.Contains(Classe_Operacoes.Lista_Tipos(GetType(Operacao_Entrada)), Function(T) CStr(T.Codigo) = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Operacao_Entrada.Pedido_Compra)))
     End Sub
 
+    ''' <summary>The register's code box: a code no operation has, typed over a loaded one, is a new operation under it.</summary>
+    <Fact>
+    Public Sub Codigo_livre_digitado_sobre_a_operacao_carregada_vira_nova_operacao()
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {{"Operacoes", {New S9_Classe_Dados.Operacoes With {.Ordem = 3, .Codigo = "3", .Nome = "Venda", .Entrada_Saida = "S"}}}}
+        Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                 Dim Controlador As New Classe_Operacoes
+                                                 Assert.True(Controlador.Acha1(3, False))
+                                                 Controlador.Linha.Codigo = "99"
+                                                 Linhas.Clear() ' no operation has 99
+                                                 Assert.False(Controlador.Acha1(99, False))
+                                                 Assert.Equal({"0", "99"}, {CStr(Controlador.Linha.Ordem), Controlador.Linha.Codigo})
+                                             End Sub, Linhas)
+    End Sub
+
 End Class

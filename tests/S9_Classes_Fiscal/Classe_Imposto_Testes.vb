@@ -145,4 +145,18 @@ Public Class Classe_Imposto_Testes
         Next
     End Sub
 
+    ''' <summary>The register's code box: a code no tax class has, typed over a loaded one, is a new tax class under it.</summary>
+    <Fact>
+    Public Sub Codigo_Livre_Digitado_Sobre_A_Classe_Carregada_Vira_Nova_Classe()
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {{"Classe_Imposto", {New S9_Classe_Dados.Classe_Imposto With {.Ordem = 10, .Codigo = "10", .Nome = "Classe Dez", .Tipo_Operacao = "S"}}}}
+        Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                 Dim Controlador As New Classe_Classe_Imposto
+                                                 Assert.True(Controlador.Acha1(10, False))
+                                                 Controlador.Linha.Codigo = "13"
+                                                 Linhas.Clear() ' no class has 13
+                                                 Assert.False(Controlador.Acha1(13, False))
+                                                 Assert.Equal({"0", "13"}, {CStr(Controlador.Linha.Ordem), Controlador.Linha.Codigo})
+                                             End Sub, Linhas)
+    End Sub
+
 End Class

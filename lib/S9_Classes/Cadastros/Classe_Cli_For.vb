@@ -561,6 +561,11 @@ Public Class Classe_Cli_For
         Return Achou
     End Function
 
+    ''' <summary>The register's code box: reads the row of code Codigo (a code no row has, typed over a stored row, becomes a new row).</summary>
+    Public Overloads Function Acha1_Codigo(Codigo As String) As Boolean
+        Return Acha1_Codigo(Function(C) C.Codigo = Codigo, Nothing, True)
+    End Function
+
     ''' <summary>Find any row, an inactive one too (the register's rules are not checked on finding it).</summary>
     Public Property Nao_Validar_Permissoes As Boolean
 

@@ -51,7 +51,7 @@ Public Class Classe_Filial
             Achou = Acha1(Function(F) F.Ordem = Ordem, Nothing, True)
         Else
             Dim Codigo = CLng(Valor).ToString()
-            Achou = Acha1(Function(F) F.Codigo = Codigo, Nothing, True)
+            Achou = Acha1_Codigo(Function(F) F.Codigo = Codigo, Nothing, True)
         End If
         If Achou Then Carregar_Detalhes()
         Return Achou

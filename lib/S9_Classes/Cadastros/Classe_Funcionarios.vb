@@ -135,7 +135,7 @@ Public Class Classe_Funcionarios
             Return Acha1(Function(F) F.Ordem = Ordem, Nothing, Novo_Contexto)
         End If
         Dim Codigo = Valor.ToString()
-        Return Acha1(Function(F) F.Codigo = Codigo, Nothing, Novo_Contexto)
+        Return Acha1_Codigo(Function(F) F.Codigo = Codigo, Nothing, Novo_Contexto)
     End Function
 
     ''' <summary>True when another employee already uses the code.</summary>

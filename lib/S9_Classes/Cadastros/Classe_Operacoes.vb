@@ -197,7 +197,7 @@ Public Class Classe_Operacoes
         Else
             Dim Codigo = CLng(Valor).ToString()
             Dim Direcao = Codigo_Tipo_Operacao
-            Achou = Acha1(Function(O) O.Codigo = Codigo AndAlso O.Entrada_Saida = Direcao, Nothing, True)
+            Achou = Acha1_Codigo(Function(O) O.Codigo = Codigo AndAlso O.Entrada_Saida = Direcao, Nothing, True)
         End If
         If Achou Then
             Limpar_Erros()

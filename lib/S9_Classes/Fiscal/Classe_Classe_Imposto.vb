@@ -105,7 +105,7 @@ Public Class Classe_Classe_Imposto
         Else
             Dim Codigo As String = Valor.ToString()
             Dim Tipo As String = Codigo_Tipo_Operacao
-            Achou = Acha1(Function(C) C.Codigo = Codigo AndAlso C.Tipo_Operacao = Tipo, Nothing, True)
+            Achou = Acha1_Codigo(Function(C) C.Codigo = Codigo AndAlso C.Tipo_Operacao = Tipo, Nothing, True)
         End If
         If Achou AndAlso Controla_Operacoes Then Controlador_Operacoes.Pesquisar(Linha.Ordem, False)
         Return Achou
