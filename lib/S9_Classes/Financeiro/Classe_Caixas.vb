@@ -33,6 +33,11 @@ Public Class Classe_Caixas
         Return Contexto.Set(Of Caixas)().Where(Function(C) C.Ordem_Filial = Filial)
     End Function
 
+    ''' <summary>The name of another register with the code Codigo, or "" when no other one has it.</summary>
+    Public Shadows Function Busca_Codigo_Repetido(Codigo As Object) As String
+        Return Nome_Codigo_Repetido(Codigo)
+    End Function
+
     Public ReadOnly Property Existe_Funcionarios_Fazer_Venda As Boolean
         Get
             Return Controlador_Funcionarios_Caixas_Fazer_Venda.Lista.Count > 0
