@@ -53,9 +53,25 @@ Public Class Financeiro_Ver_Plano_Contas_Testes
         ' Expense accounts 1 to 5 and revenue account 6: opened for expenses, the register proposes 7, which no account has.
         Dim Contas = Enumerable.Range(1, 6).Select(Function(C) New Plano_Contas3 With {.Ordem = C, .Codigo = CStr(C), .Rec_Desp = If(C = 6, "R", "D")}).ToList()
         Dim Proposto As Long
-        Consultas_Traduzidas_Testes.Servidor(Sub() Proposto = New Classe_Plano_Contas3("D").Proximo_Codigo(9999, "Codigo", False, 0, "Ordem_Filial", "", False),
-                                             New Dictionary(Of String, IEnumerable) From {{"Plano_Contas3", Contas}})
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub() Proposto = New Classe_Plano_Contas3("D").Proximo_Codigo(9999, "Codigo", False, 0, "Ordem_Filial", "", False),
+                                                            New Dictionary(Of String, IEnumerable) From {{"Plano_Contas3", Contas}})
         Assert.Equal(7L, Proposto)
+        ' The server here answers every row whatever the query filters: the query itself must read all level 3 accounts.
+        Assert.DoesNotContain("WHERE", Servidor.Comandos.Single())
+    End Sub
+
+    <Fact>
+    Public Sub Cadastro_Basico_Do_Nivel3_De_Despesas_Acha_Repetidos_O_Codigo_E_O_Nome_De_Uma_Conta_De_Receitas()
+        ' Revenue account 6 exists: opened for expenses, 6 typed is a repeated code (GRAVAR then loads it), its name a repeated name.
+        Dim Repetido As Boolean, Codigo_Nome As Long
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                                Dim Contas As New Classe_Plano_Contas3("D")
+                                                                Repetido = Contas.Busca_Codigo_Repitido(6)
+                                                                Codigo_Nome = Contas.Busca_Nome_Repetido("Juros recebidos")
+                                                            End Sub, New Dictionary(Of String, IEnumerable) From {{"Plano_Contas3", {New Plano_Contas3 With {.Ordem = 6, .Codigo = "6", .Nome = "Juros recebidos", .Rec_Desp = "R"}}}})
+        Assert.True(Repetido)
+        Assert.Equal(6L, Codigo_Nome)
+        Assert.All(Servidor.Comandos, Sub(C) Assert.DoesNotMatch("WHERE[\s\S]*Rec_Desp", C))
     End Sub
 
     <Fact>

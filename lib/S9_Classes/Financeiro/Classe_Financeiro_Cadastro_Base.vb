@@ -21,7 +21,7 @@ Public MustInherit Class Classe_Financeiro_Cadastro_Base(Of T As {Class, New})
         Return Contexto.Set(Of T)()
     End Function
 
-    ''' <summary>The rows whose codes a new code must not repeat (those of Linhas unless a register says otherwise).</summary>
+    ''' <summary>The rows whose codes a new code must not repeat, read by the repeated-code and repeated-name checks too (those of Linhas unless a register says otherwise).</summary>
     Protected Overridable Function Linhas_Codigos(Contexto As S9DbContext) As IQueryable(Of T)
         Return Linhas(Contexto)
     End Function
@@ -94,7 +94,7 @@ Public MustInherit Class Classe_Financeiro_Cadastro_Base(Of T As {Class, New})
     Private Function Outra_Linha(Campo As String, Valor As Object) As T
         Dim Ordem_Atual As Integer = If(Linha Is Nothing, 0, CInt(Valor_Campo(Linha, "Ordem")))
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
-            Return Linhas(Contexto).AsNoTracking().Where(Igual(Campo, Valor)).ToList().
+            Return Linhas_Codigos(Contexto).AsNoTracking().Where(Igual(Campo, Valor)).ToList().
                 FirstOrDefault(Function(L) CInt(Valor_Campo(L, "Ordem")) <> Ordem_Atual)
         End Using
     End Function
