@@ -15,7 +15,24 @@ Public Class Funcionarios_Cli_For_Testes
         Assert.ThrowsAny(Of Exception)(Sub() Controlador.Gravar_Linha())
 
         Assert.Equal(42, Controlador.Linha.Ordem_Cli_For)
-        Assert.Null(Controlador.Detalhe_Cli_For.Valor_Salvar)
+    End Sub
+
+    <Fact>
+    Public Sub Fornecedor_Do_Funcionario_Aparece_Ao_Carregar_E_O_Codigo_Digitado_E_Gravado()
+        ' The company tab's supplier boxes show the controller's supplier: employee 50's when loaded; 900 typed for 51 is written.
+        Assert.Equal("Detalhe_Cli_For.Valor_Chave", Campos_Ligados_Testes.Caminho("UC_Funcionarios_Empresa", "Codigo_Fornecedor", "Text"))
+        Assert.Equal("Detalhe_Cli_For.Valor_Detalhe", Campos_Ligados_Testes.Caminho("UC_Funcionarios_Empresa", "Nome_Fornecedor", "Text"))
+        Dim Nome As Object = Nothing
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                                Dim Controlador As New Classe_Funcionarios With {.Linha = New Funcionarios With {.Ordem = 50, .Ordem_Cli_For = 7}}
+                                                                Nome = Controlador.Detalhe_Cli_For.Valor_Detalhe
+                                                                Controlador.Nova_Linha()
+                                                                Controlador.Linha.Codigo = "51" : Controlador.Linha.Nome = "Bia" : Controlador.Linha.Apelido = "Bia" : Controlador.Linha.Senha = "x"
+                                                                Controlador.Detalhe_Cli_For.Valor_Chave = "900"
+                                                                Controlador.Gravar_Linha()
+                                                            End Sub, New Dictionary(Of String, IEnumerable) From {{"Cli_For", {New Cli_For With {.Ordem = 7, .Codigo = "900", .Nome = "Ana Fornecimentos"}}}})
+        Assert.Equal("Ana Fornecimentos", Nome)
+        Assert.Equal(7, Servidor.Inserida("Funcionarios")("Ordem_Cli_For"))
     End Sub
 
     ''' <summary>

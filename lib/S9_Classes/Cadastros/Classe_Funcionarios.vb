@@ -284,7 +284,6 @@ Public Class Classe_Funcionarios
         Validar()
         If _Detalhe_Cli_For IsNot Nothing AndAlso IsNumeric(_Detalhe_Cli_For.Valor_Salvar) Then
             Linha.Ordem_Cli_For = CInt(_Detalhe_Cli_For.Valor_Salvar)
-            _Detalhe_Cli_For.Inicializar()
         End If
         Dim Ordem_Anterior = Linha.Ordem
         MyBase.Gravar_Linha()
@@ -405,13 +404,14 @@ Public Class Classe_Funcionarios
         Return If(Linha Is Nothing, 0, Linha.Ordem)
     End Function
 
-    ''' <summary>Another row becomes current: the lists bound to it are read again when next shown.</summary>
+    ''' <summary>Another row becomes current: the lists bound to it are read again when next shown, its supplier (Detalhe_Cli_For) at once.</summary>
     Public Overrides Property Linha As Funcionarios
         Get
             Return MyBase.Linha
         End Get
         Set(value As Funcionarios)
             MyBase.Linha = value
+            Detalhe_Cli_For.Valor_Salvar = If(value Is Nothing, 0, value.Ordem_Cli_For)
             For Each Nome In {"Controlador_Segurancas", "Controlador_Permissoes", "Controlador_Situacoes_OS", "Controlador_Historico", "Controlador_Tab_Bloqueadas", "Lista_Caixas_Padrao", "Permite_Selecionar_Caixa_Detalhe",
                       "Comissao_Vendas_Padrao_Vista", "Comissao_Vendas_Padrao_Prazo", "Comissao_Servicos_Padrao_Vista", "Comissao_Vendas_2_Vista", "Comissao_Servicos_2_Vista"}
                 Envia_Propriedade_Alterada(Nome)
