@@ -67,7 +67,15 @@ Public Class UC_Caixa_Movimento_Inicio_v2
 #Region "Funções"
 
     Private Sub Iniciar_Movimentacao()
-
+        Try
+            Tela_Pai.Controlador.Validar()
+        Catch ex As S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco
+            Dim Controle As Object = If(ex.Nome_Campo = "Filial", Filial, Caixa)
+            Controle.Mensagem_Erro = ex.Message
+            Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Componente_Pai:=Controle)
+            Exit Sub
+        End Try
+        Modulo_Animacoes.Ocultar_Tela(Me, 300, 0, True, Nothing, False, Nothing)
     End Sub
 
 #End Region
