@@ -47,7 +47,7 @@ Public Class UC_Caixa_Movimento_Cartao_Convenio_v2
     ' Built as Pagar with the account type fixed to Convenio. Credit and debit are disabled and
     ' the card type is locked, so the add screen only offers agreement cards.
     Dim Cartao_Add As New Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2(Enumerador.Financeiro.Pagar_Receber.Pagar)
-    Cartao_Add.Tipo_Conta = Enumerador.Financeiro.Tipos_Conta.Convenio
+    Cartao_Add.Tipo_Conta = Enumerador.Financeiro.Tipos_Conta.Cart_o_de_Conv_nio
     ' Valor máximo de parcelas no cartão de convênio é 99
     Cartao_Add.Cartoes_Maxima_Parcelas = 99
     Cartao_Add.Permite_Cartao_Convenio = True

@@ -51,7 +51,7 @@ Public Class UC_Caixa_Movimento_Cartao_Credito_v2
                 ' cards with the type fixed. Up to 99 installments are allowed.
                 Dim Cartao_Credito_Pagamento_Recebimento As New Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2(Enumerador.Financeiro.Pagar_Receber.Nulo)
 
-                Cartao_Credito_Pagamento_Recebimento.Tipo_Conta = Enumerador.Financeiro.Tipos_Conta.Cartoes
+                Cartao_Credito_Pagamento_Recebimento.Tipo_Conta = Enumerador.Financeiro.Tipos_Conta.Cart_o_de_Cr_dito
                 Cartao_Credito_Pagamento_Recebimento.Cartoes_Maxima_Parcelas = 99
 
                 ' Para cartão de crédito não pode ter cartão de convênio ou débito, apenas crédito.

@@ -45,7 +45,7 @@ Public Class UC_Caixa_Movimento_Cartao_Debito_v2
 
                 Dim CardPayment As New Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2(Enumerador.Financeiro.Pagar_Receber.A_Receber)
 
-                CardPayment.Tipo_Conta = Enumerador.Financeiro.Tipos_Conta.Caixa
+                CardPayment.Tipo_Conta = Enumerador.Financeiro.Tipos_Conta.Cart_o_de_D_bito
 
                 ' Only debit cards are offered, and Fixar_Tipo_Cartao stops the card type from
                 ' being changed on the add screen.

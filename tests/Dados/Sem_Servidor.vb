@@ -92,6 +92,9 @@ Public Class Sem_Servidor
         ElseIf Sql.StartsWith("SELECT " & vbCrLf & "    CASE WHEN ( EXISTS") Then
             Tabela.Columns.Add("C1", GetType(Boolean))
             Tabela.Rows.Add(False)
+        ElseIf Sql = "SELECT GETDATE()" Then
+            Tabela.Columns.Add("C1", GetType(Date))
+            Tabela.Rows.Add(Date.Now)
         ElseIf Sql.StartsWith("SELECT " & vbCrLf & "    [GroupBy1].[A1] AS [C1]") Then
             Tabela.Columns.Add("C1")
             Tabela.Rows.Add(DBNull.Value)

@@ -91,4 +91,40 @@ Public Class Movimento_Caixa_Testes
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A convênio slip added on its tab and written by the movement is found by the tab's own take-out (a payable of
+    ''' the convênio card kind, open in the register), and by the administrator of the card chosen, which the log names.
+    ''' </summary>
+    <Fact>
+    Public Sub Cartao_De_Convenio_Gravado_E_Achado_Pela_Retirada_Da_Aba()
+        Dim Movimento As Classe_Movimento_Caixa_v2 = Nothing
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Movimento = New Classe_Movimento_Caixa_v2
+                Movimento.Detalhe_Caixa.Desabilita_Buscas = True
+                Movimento.Detalhe_Caixa.Valor_Salvar = 4
+                Dim Adicionar As New Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2(Pagar_Receber.Pagar) With {.Tipo_Conta = Tipos_Conta.Cart_o_de_Conv_nio, .Valor = 25D}
+                Adicionar.Detalhe_Cartao.Desabilita_Buscas = True
+                Adicionar.Detalhe_Cartao.Valor_Salvar = 9
+                Adicionar.Adicionar_Cartao()
+                Movimento.Controlador_Aba_Cartao_Convenio.Controlador_Recebimento_Pagamento_Cartao.Lista_Formas_Contas = Adicionar.Lista_Formas_Contas
+                Assert.True(Movimento.Efetivar_Movimentacao().Result)
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Administradoras_Cartao", {New Administradoras_Cartao With {.Ordem = 9, .Codigo = "V1"}}}})
+
+        Dim Retirada As New Classe_Financeiro_Contas_Cartoes(Pagar_Receber.Pagar, Tela_De_Origem.Caixa)
+        With Retirada.Pesquisa_Filtro
+            .Tipo_Conta_Cartao_Credito = False
+            .Tipo_Conta_Cartao_Debito = False
+            .Situacao_Em_Aberto = True
+            .Check_Caixa = True
+            .Detalhe_Caixa.Desabilita_Buscas = True
+            .Detalhe_Caixa.Valor_Salvar = 4
+            .Detalhe_Adm_Cartao.Desabilita_Buscas = True
+            .Detalhe_Adm_Cartao.Valor_Salvar = "V1"
+        End With
+        Dim Conta = CType(Movimento.Controlador_Aba_Cartao_Convenio.Controlador_Financeiro_Conta.Lista(0), Financeiro_Contas)
+        Assert.Equal(Retirada.Codigo_Pagar_Receber, Conta.Pagar_Receber)
+        Assert.Single(Retirada.Pesquisa_Filtro.Aplicar({Conta}.AsQueryable()))
+    End Sub
+
 End Class

@@ -333,12 +333,14 @@ Public Class Classe_Caixa_Movimento_v2
         Friend Overrides Sub Gravar(Contexto As S9DbContext, Ordem_Filial As Integer, Ordem_Caixa As Integer, Usuario As Integer, Data As Date, Descricao As String)
             Dim Adicionadas As New List(Of Financeiro_Contas)
             For Each Forma In Formas_Adicionar
+                Dim Administradora = Forma.Ordem_Administradora_Cartao
                 Adicionadas.Add(New Financeiro_Contas With {
-                    .Pagar_Receber = Codigo(Pagar_Receber.Receber), .Tipo = If(String.IsNullOrEmpty(Forma.Tipo), Codigo(Tipo_Conta), Forma.Tipo),
+                    .Pagar_Receber = Codigo(If(Tipo_Conta = Tipos_Conta.Cart_o_de_Conv_nio, Pagar_Receber.Pagar, Pagar_Receber.Receber)), .Tipo = If(String.IsNullOrEmpty(Forma.Tipo), Codigo(Tipo_Conta), Forma.Tipo),
                     .Situacao = Codigo(Situacao_Conta.Em_Aberto), .Descricao = Descricao, .Ordem_Cli_For = Forma.Ordem_Cli_For, .Ordem_Filial = Ordem_Filial,
                     .Ordem_Caixa = Ordem_Caixa, .Data_Emissao = Data.Date, .Data_Vencimento = If(Forma.Data_Vencimento, Data.Date), .Valor_Base = Forma.Valor,
                     .Valor_Total = Forma.Valor, .Valor_Taxa = Forma.Valor_Taxa, .Cheque_Numero = Forma.Cheque_Numero, .Cheque_Chave_Unica = Forma.Cheque_Chave_Unica,
                     .Ordem_Banco = Forma.Ordem_Banco, .Cartao_Numero = Forma.Cartao_Numero, .Ordem_Administradora_Cartao = Forma.Ordem_Administradora_Cartao,
+                    .Codigo_Administradoras_Cartao = Contexto.Set(Of Administradoras_Cartao)().Where(Function(A) A.Ordem = Administradora).Select(Function(A) A.Codigo).FirstOrDefault(),
                     .Ordem_Conta_Bancaria = Forma.Ordem_Conta_Bancaria, .Tela_Origem = Tela_De_Origem.Caixa_Movimentacao.ToString()})
             Next
             Contexto.Set(Of Financeiro_Contas)().AddRange(Adicionadas)
