@@ -127,4 +127,21 @@ Public Class Movimento_Caixa_Testes
         Assert.Single(Retirada.Pesquisa_Filtro.Aplicar({Conta}.AsQueryable()))
     End Sub
 
+    ''' <summary>The add screens' total (bound as Total_Formas_Contas) follows the cheques added: 30,00 and 20,00 show 50,00.</summary>
+    <Fact>
+    Public Sub Tela_De_Adicionar_Cheques_Mostra_O_Total_Dos_Cheques()
+        Dim Cheques As New Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2(Pagar_Receber.Receber, True) With {.Tipo_Conta = Tipos_Conta.Cheque_A_Vista}
+        Dim Avisados As New List(Of String)
+        AddHandler Cheques.PropertyChanged, Sub(O, E) Avisados.Add(E.PropertyName)
+        Cheques.Detalhe_Banco.Desabilita_Buscas = True
+        Cheques.Detalhe_Banco.Valor_Salvar = 1
+        For Each Valor In {30D, 20D}
+            Cheques.Codigo_Cheque = "10" & Valor
+            Cheques.Valor = Valor
+            Cheques.Adicionar_Cheque()
+        Next
+        Assert.Equal(50D, CallByName(Cheques, "Total_Formas_Contas", CallType.Get))
+        Assert.Equal(2, Avisados.Where(Function(P) P = "Total_Formas_Contas").Count())
+    End Sub
+
 End Class

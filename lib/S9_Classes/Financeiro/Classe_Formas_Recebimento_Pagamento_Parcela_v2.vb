@@ -32,6 +32,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_v2
 
     Public Sub New(Tipo_RecPag As Pagar_Receber)
         Me.Tipo_RecPag = Tipo_RecPag
+        AddHandler PropertyChanged, Sub(O, E) If E.PropertyName = "Total" Then Envia_Propriedade_Alterada("Total_Formas_Contas")
     End Sub
 
     ''' <summary>The forms of payment the customer may buy with (its register's Compra_* fields).</summary>
@@ -119,6 +120,13 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_v2
     Public ReadOnly Property Total As Decimal
         Get
             Return Lista_Formas_Contas.Sum(Function(P) P.Valor)
+        End Get
+    End Property
+
+    ''' <summary>The same total, as the add screens of the cash register movement bind it (notified with Total).</summary>
+    Public ReadOnly Property Total_Formas_Contas As Decimal
+        Get
+            Return Total
         End Get
     End Property
 
