@@ -174,6 +174,7 @@ Public Class UC_Caixa_Movimento_Cheque_Pre_v2
         ' Both lists are built from the same selection, one collection for each.
         Tela_Pai.Controlador.Controlador_Aba_Cheque_Pre.Parcelas_Remover = Observable.ToObservableCollection(Parcelas)
         Tela_Pai.Controlador.Controlador_Aba_Cheque_Pre.Parcelas_Remover_Detalhes = Observable.ToObservableCollection(Parcelas)
+        Tela_Pai.Valor_Total_Retirado.GetBindingExpression(JaltaRioTextBlockNumerico.ValorProperty).UpdateTarget()
     End Sub
 
     Private Sub _Tela_Pesquisar_Cheques_Fechou_Tela() Handles _Tela_Pesquisar_Cheques.Fechou_Tela

@@ -99,6 +99,7 @@ Public Class UC_Caixa_Movimento_Cheque_v2
 		Tela_Pai.Controlador.Controlador_Aba_Cheque.Parcelas_Remover = JaltaRio_Funcoes.Observable.ToObservableCollection(Of IFinanceiro_Contas)(Parcelas)
 
 		Tela_Pai.Controlador.Controlador_Aba_Cheque.Parcelas_Remover_Detalhes = JaltaRio_Funcoes.Observable.ToObservableCollection(Of IFinanceiro_Contas)(Parcelas)
+		Tela_Pai.Valor_Total_Retirado.GetBindingExpression(JaltaRioTextBlockNumerico.ValorProperty).UpdateTarget()
 
 	End Sub
 
