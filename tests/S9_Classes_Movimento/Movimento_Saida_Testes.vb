@@ -491,6 +491,22 @@ Public Class Movimento_Saida_Testes
     End Sub
 
     ''' <summary>
+    ''' A sale with no second seller or commissioned, new or read again, holds them as empty rows, which the item header reads
+    ''' to start the item after P1 (Confirma_Prod_Serv).
+    ''' </summary>
+    <Fact>
+    Public Sub Venda_Sem_Vendedor_2_Nem_Comissionado_Os_Tem_Em_Linhas_Vazias()
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                For Each Lida In {False, True}
+                    Dim Venda As New Classe_Movimento_Saida_Tela_Saida(True)
+                    If Lida Then Assert.True(Venda.Acha1(1L)) Else Venda.Nova_Linha()
+                    Assert.Equal({0, 0}, {Venda.Controlador_Vendedor_2.Linha.Ordem, Venda.Controlador_Comissionado.Linha.Ordem})
+                Next
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Movimento", {New Movimento With {.Ordem = 1, .Sequencia = 101, .Ordem_Filial = 3, .Entrada_Saida = "S"}}}})
+    End Sub
+
+    ''' <summary>
     ''' The delivery panel of a sale of P1 2 × 10,00 and P2 1 × 25,00 (a service beside them counts no unit) with 12 kg typed: the
     ''' weight is the sale's Peso_Final, and the freights with prices for SP are listed with their values for it, in São Paulo (the
     ''' capital) the own fleet per item 14,00, the carrier per parcel 12,00 with its customer/supplier register, the per-weight one

@@ -699,7 +699,17 @@ Public MustInherit Class Classe_Movimento
         If _Controlador_Operacoes IsNot Nothing AndAlso _Controlador_Operacoes.Linha IsNot Nothing Then Linha.Tipo_Operacao = _Controlador_Operacoes.Linha.Tipo
         Controlador_Itens.Controlador_Movimento = Me
         Controlador_Itens.Inicia_Lista_Editavel()
+        Limpar_Vendedor_2_Comissionado()
         Movimento_Alterado = False
+    End Sub
+
+    ''' <summary>
+    ''' A movement with no second seller or commissioned holds them as empty rows (as the removal of the second seller
+    ''' does), from which the item header starts each next item.
+    ''' </summary>
+    Private Sub Limpar_Vendedor_2_Comissionado()
+        If Linha.Ordem_Vendedor2 = 0 Then Controlador_Vendedor_2.Nova_Linha()
+        If Linha.Ordem_Comissionado = 0 Then Controlador_Comissionado.Nova_Linha()
     End Sub
 
     ''' <summary>The note's exit date is asked again (Chama_Tela_Data_Saida).</summary>
@@ -734,6 +744,7 @@ Public MustInherit Class Classe_Movimento
         Controlador_Checkout.Tomar_Movimento(Linha.Ordem)
         Ler_Operacao_Pesquisa()
         Ler_Cli_For_Do_Movimento()
+        Limpar_Vendedor_2_Comissionado()
         Guardar_Linha_Original()
         If Linha.Ordem_Filial <> 0 AndAlso Controlador_Operacoes IsNot Nothing Then RaiseEvent Concluiu_Acha1_Operacao()
         Movimento_Alterado = False
