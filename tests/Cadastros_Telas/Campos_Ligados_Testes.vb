@@ -118,6 +118,8 @@ Public Class Campos_Ligados_Testes
         Ligados("Tela_Transferencia_Entre_Filiais_Configuracoes", GetType(Classe_Saida_Tela_Transferencia), "", "Operacao_Saida_Busca", "Operacao_Entrada_Busca")
         Ligados("OperationSwapControl", GetType(S9_Utilitarios_Dados.Detalhes_Sub_Tabela(Of S9_Classe_Dados.Operacoes)), "Detalhe_Operacao.", "JaltaRioTextBox_Operacao", "Operacao_Nome")
         Ligados("Tela_Caixa_Movimento_v2", GetType(Classe_Movimento_Caixa_v2), "", "Valor_Total_Adicionado", "Valor_Total_Retirado")
+        ' The item header's product box shows the item's code; what is typed there reaches the item only through the lookup.
+        Assert.EndsWith("UpdateSourceTrigger=Explicit}", CStr(XElement.Parse(Fonte("UC_Movimento_Prod_Serv_Cabecalho.xaml")).Descendants().Single(Function(E) Nome(E) = "Busca_ProdServ").Attribute("Text")))
         Ligados("UC_Movimento_Prod_Serv_Cabecalho", GetType(Classe_Movimento_Item), "", "Busca_ProdServ")
         Ligados("uc_movimento_busca_filtro_basico", GetType(Classe_Movimento), "", "Observacao", "Valor")
         Ligados("UC_ProdServ_Busca_Avancada_Filtro_Consulta_1", GetType(Classe_ProdServ_Pesquisa_Avancada), "", "Observacao")
