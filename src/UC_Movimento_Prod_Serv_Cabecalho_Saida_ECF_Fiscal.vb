@@ -8,7 +8,7 @@ Imports System.Windows.Controls
 
 Imports System.ComponentModel
 ''' <summary>
-''' ECF variant of the fiscal sales header, used only for the Cupom_Fiscal screen type. It reuses
+''' ECF variant of the fiscal sales header, used only for the Saida_Fiscal screen type. It reuses
 ''' the fiscal header's behaviour as is.
 ''' </summary>
 Public Class UC_Movimento_Prod_Serv_Cabecalho_Saida_ECF_Fiscal

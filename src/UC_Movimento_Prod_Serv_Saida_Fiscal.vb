@@ -28,9 +28,9 @@ Public Class UC_Movimento_Prod_Serv_Saida_Fiscal
 #Region "Métodos"
 
     Protected Overrides Function Criar_Cabecalho_Prod_Serv() As UC_Movimento_Prod_Serv_Cabecalho
-        ' Only Cupom_Fiscal gets the ECF header. Every other screen type gets the generic fiscal
+        ' Only Saida_Fiscal gets the ECF header. Every other screen type gets the generic fiscal
         ' header.
-        If Tela_Pai.Tipo_Tela = Enumerador.Movimento.Telas.Telas_Movimento.Cupom_Fiscal Then
+        If Tela_Pai.Tipo_Tela = Enumerador.Movimento.Telas.Telas_Movimento.Saida_Fiscal Then
             Return New UC_Movimento_Prod_Serv_Cabecalho_Saida_ECF_Fiscal(Tela_Pai,
                                                                  Instanciar_Configuracoes_Prod_Serv_Cabecalho,
                                                                  Tela_Pai.Tela_Raiz,
@@ -61,7 +61,7 @@ Public Class UC_Movimento_Prod_Serv_Saida_Fiscal
     Protected Overrides Sub Continua_Apagando_Produto(ByVal Item_Selecionado As Movimento_Item)
         ' Permission is checked only on the ECF fiscal screen. Other screens go straight to the
         ' base delete.
-        If Tela_Pai.Tipo_Tela = Enumerador.Movimento.Telas.Telas_Movimento.Cupom_Fiscal AndAlso Not Tela_Pai.Controlador_Movimento.Permissoes_Movimento.VENDAS_PODE_CANCELAR_ITEM("O funcionário '" & S9_Ambiente.Ambiente.Usuario_Atual.Instancia.Apelido & "' não tem permissão para cancelar um item.") Then
+        If Tela_Pai.Tipo_Tela = Enumerador.Movimento.Telas.Telas_Movimento.Saida_Fiscal AndAlso Not Tela_Pai.Controlador_Movimento.Permissoes_Movimento.VENDAS_PODE_CANCELAR_ITEM("O funcionário '" & S9_Ambiente.Ambiente.Usuario_Atual.Instancia.Apelido & "' não tem permissão para cancelar um item.") Then
             S9_Funcoes.Dialogo_Modal.Mostrar("Atenção", "O funcionário '" & S9_Ambiente.Ambiente.Usuario_Atual.Instancia.Apelido & "' não tem permissão para cancelar um item.", Tela_Pai.Retorna_Objeto_Foco_Aba_Atual, Nothing, Nothing, False, "OK", S9_Funcoes.Tamanhos_Dialogo_Modal.Medio)
 
             ' Returning before the base call leaves the item on the receipt when permission is
