@@ -69,4 +69,17 @@ Public Class Filtros_Movimento_Testes
         Assert.Equal({1}, Ordens(Filtrado))
     End Sub
 
+    ''' <summary>What is typed in the movement's OBSERVACOES box (a sale's and an entry's) is the observation the search's Observacao filter reads.</summary>
+    <Fact>
+    Public Sub Observacao_Digitada_No_Movimento_E_A_Que_A_Busca_Le()
+        Dim Pesquisas = {New View_Movimento_Pesquisa With {.Ordem_Movimento = 1, .Entrada_Saida = "S", .Tipo = "VND"}}.AsQueryable()
+        For Each Caixa In {"Texto_Observacoes", "Texto_Observacoes_Entrada"}
+            Dim Venda As New Movimento With {.Ordem = 1}
+            Campos_Ligados_Testes.Escrever(Venda, Campos_Ligados_Testes.Caminho("MovementScreenBase", Caixa, "Text").Replace("Controlador_Movimento.Linha.", ""), "entregar pela manha")
+            Dim Filtrado = Filtro()
+            Filtrado.Observacao = "manha"
+            Assert.Equal({1}, Filtrado.Filtrar(Pesquisas, "", Nothing, Nothing, {Venda}.AsQueryable()).Select(Function(M) M.Ordem_Movimento))
+        Next
+    End Sub
+
 End Class
