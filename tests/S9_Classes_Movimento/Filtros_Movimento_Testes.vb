@@ -82,4 +82,16 @@ Public Class Filtros_Movimento_Testes
         Next
     End Sub
 
+    ''' <summary>The reference typed in the sale's REFERENCIA INTERNA box is kept with the movement, and the search's Ref. Interna box finds it.</summary>
+    <Fact>
+    Public Sub Referencia_Interna_Digitada_Na_Venda_E_A_Que_A_Busca_Acha()
+        Dim Pesquisas = {1, 2}.Select(Function(O) New View_Movimento_Pesquisa With {.Ordem_Movimento = O, .Entrada_Saida = "S", .Tipo = "VND"}).ToList().AsQueryable()
+        Dim Venda As New Movimento With {.Ordem = 1}
+        Campos_Ligados_Testes.Escrever(Venda, Campos_Ligados_Testes.Caminho("MovementScreenBase", "Referencia_Interna", "Text").Replace("Controlador_Movimento.Linha.", ""), "PED-778")
+        Dim Filtrado = Filtro()
+        Campos_Ligados_Testes.Escrever(Filtrado, Campos_Ligados_Testes.Caminho("uc_movimento_busca_filtro_basico", "Ref_Interna", "Text").Replace("Controlador_Filtros.", ""), "778")
+        Dim Movimentos = {Venda, New Movimento With {.Ordem = 2, .Documento = ""}}.AsQueryable()
+        Assert.Equal({1}, Filtrado.Filtrar(Pesquisas, "", Nothing, Nothing, Movimentos).Select(Function(M) M.Ordem_Movimento))
+    End Sub
+
 End Class

@@ -97,7 +97,7 @@ Public Class Classe_Configuracoes_Filtros_Movimento
         For Each Tipo In Tipos_Operacao_Saida.Keys.Concat({"Ajuste_Estoque", "Gratis", "Entrega_VEF", "Outros"})
             CallByName(Me, "Tipo_Operacao_" & Tipo, CallType.Set, True)
         Next
-        Observacao = "" : Valor = 0
+        Observacao = "" : Valor = 0 : Ref_Interna = ""
         Detalhe_1 = "" : Detalhe_2 = "" : Detalhe_3 = "" : Detalhe_4 = "" : Detalhe_5 = "" : Detalhe_6 = "" : Detalhe_7 = "" : Detalhe_8 = ""
     End Sub
 
@@ -144,8 +144,9 @@ Public Class Classe_Configuracoes_Filtros_Movimento
             Consulta = Consulta.Where(Function(M) Itens.Any(Function(I) I.Ordem_Movimento = M.Ordem_Movimento AndAlso Not I.Linha_Excluida AndAlso If(I.Ordem_Prod_Serv, 0) = Produto AndAlso
                                                                 (Cor = 0 OrElse I.Ordem_Cor = Cor) AndAlso (Tamanho = 0 OrElse I.Ordem_Tamanho = Tamanho)))
         End If
-        Dim Texto_Observacao = If(Observacao, "").Trim, Valor_Movimento = Valor
+        Dim Texto_Observacao = If(Observacao, "").Trim, Valor_Movimento = Valor, Referencia = If(Ref_Interna, "").Trim
         If Texto_Observacao <> "" AndAlso Movimentos IsNot Nothing Then Consulta = Consulta.Where(Function(M) Movimentos.Any(Function(Mv) Mv.Ordem = M.Ordem_Movimento AndAlso Mv.Observacao.Contains(Texto_Observacao)))
+        If Referencia <> "" AndAlso Movimentos IsNot Nothing Then Consulta = Consulta.Where(Function(M) Movimentos.Any(Function(Mv) Mv.Ordem = M.Ordem_Movimento AndAlso Mv.Documento.Contains(Referencia)))
         If Valor_Movimento <> 0 AndAlso Movimentos IsNot Nothing Then Consulta = Consulta.Where(Function(M) Movimentos.Any(Function(Mv) Mv.Ordem = M.Ordem_Movimento AndAlso Mv.Preco_Final_Somado = Valor_Movimento))
         If Documentos IsNot Nothing AndAlso (Somente_NFe_NFCe_Cupom_Fiscal OrElse Somente_Nota_Ao_Consumidor) Then
             Dim Modelos = If(Somente_Nota_Ao_Consumidor, {Classe_Movimento_Documentos_Fiscais.Modelo_Nota_Consumidor}, {"55", "65", Classe_Movimento_Documentos_Fiscais.Modelo_Cupom_Fiscal}).ToList()
@@ -207,6 +208,16 @@ Public Class Classe_Configuracoes_Filtros_Movimento
             Return Ler(0D)
         End Get
         Set(value As Decimal)
+            Gravar(value)
+        End Set
+    End Property
+
+    ''' <summary>Text the movement's internal reference (Documento) must hold (empty: any).</summary>
+    Public Property Ref_Interna As String
+        Get
+            Return Ler("")
+        End Get
+        Set(value As String)
             Gravar(value)
         End Set
     End Property
