@@ -94,4 +94,18 @@ Public Class Filtros_Movimento_Testes
         Assert.Equal({1}, Filtrado.Filtrar(Pesquisas, "", Nothing, Nothing, Movimentos).Select(Function(M) M.Ordem_Movimento))
     End Sub
 
+    ''' <summary>The value filter compares the total as the radio checked says (its option written where it binds): 35,00 and 10,00 against 20,00.</summary>
+    <Fact>
+    Public Sub Valor_Compara_Como_Diz_O_Radio_Marcado()
+        Dim Pesquisas = {1, 2}.Select(Function(O) New View_Movimento_Pesquisa With {.Ordem_Movimento = O, .Entrada_Saida = "S", .Tipo = "VND"}).ToList().AsQueryable()
+        Dim Movimentos = {New Movimento With {.Ordem = 1, .Preco_Final_Somado = 35D}, New Movimento With {.Ordem = 2, .Preco_Final_Somado = 10D}}.AsQueryable()
+        Dim Filtrado = Filtro()
+        Filtrado.Valor = 20D
+        For Each Caso In {({1}, "Superior"), ({2}, "Inferior"), ({1, 2}, "Todos")}
+            Dim Radio = CStr(XElement.Parse(Campos_Ligados_Testes.Fonte("uc_movimento_busca_filtro_basico.xaml")).Descendants().Single(Function(E) CStr(E.Attribute("{http://schemas.microsoft.com/winfx/2006/xaml}Name")) = Caso.Item2).Attribute("IsChecked"))
+            Campos_Ligados_Testes.Escrever(Filtrado, Campos_Ligados_Testes.Caminho_Da_Ligacao(Radio).Replace("Controlador_Filtros.", ""), Text.RegularExpressions.Regex.Match(Radio, "ConverterParameter=(\w+)").Groups(1).Value)
+            Assert.Equal(Caso.Item1, Filtrado.Filtrar(Pesquisas, "", Nothing, Nothing, Movimentos).Select(Function(M) M.Ordem_Movimento))
+        Next
+    End Sub
+
 End Class

@@ -97,7 +97,7 @@ Public Class Classe_Configuracoes_Filtros_Movimento
         For Each Tipo In Tipos_Operacao_Saida.Keys.Concat({"Ajuste_Estoque", "Gratis", "Entrega_VEF", "Outros"})
             CallByName(Me, "Tipo_Operacao_" & Tipo, CallType.Set, True)
         Next
-        Observacao = "" : Valor = 0 : Ref_Interna = ""
+        Observacao = "" : Valor = 0 : Comparacao_Valor = "Igual" : Ref_Interna = ""
         Detalhe_1 = "" : Detalhe_2 = "" : Detalhe_3 = "" : Detalhe_4 = "" : Detalhe_5 = "" : Detalhe_6 = "" : Detalhe_7 = "" : Detalhe_8 = ""
     End Sub
 
@@ -147,7 +147,11 @@ Public Class Classe_Configuracoes_Filtros_Movimento
         Dim Texto_Observacao = If(Observacao, "").Trim, Valor_Movimento = Valor, Referencia = If(Ref_Interna, "").Trim
         If Texto_Observacao <> "" AndAlso Movimentos IsNot Nothing Then Consulta = Consulta.Where(Function(M) Movimentos.Any(Function(Mv) Mv.Ordem = M.Ordem_Movimento AndAlso Mv.Observacao.Contains(Texto_Observacao)))
         If Referencia <> "" AndAlso Movimentos IsNot Nothing Then Consulta = Consulta.Where(Function(M) Movimentos.Any(Function(Mv) Mv.Ordem = M.Ordem_Movimento AndAlso Mv.Documento.Contains(Referencia)))
-        If Valor_Movimento <> 0 AndAlso Movimentos IsNot Nothing Then Consulta = Consulta.Where(Function(M) Movimentos.Any(Function(Mv) Mv.Ordem = M.Ordem_Movimento AndAlso Mv.Preco_Final_Somado = Valor_Movimento))
+        If Valor_Movimento <> 0 AndAlso Movimentos IsNot Nothing AndAlso Comparacao_Valor <> "Todos" Then
+            Dim Com_Valor = If(Comparacao_Valor = "Superior", Movimentos.Where(Function(Mv) Mv.Preco_Final_Somado > Valor_Movimento),
+                               If(Comparacao_Valor = "Inferior", Movimentos.Where(Function(Mv) Mv.Preco_Final_Somado < Valor_Movimento), Movimentos.Where(Function(Mv) Mv.Preco_Final_Somado = Valor_Movimento)))
+            Consulta = Consulta.Where(Function(M) Com_Valor.Any(Function(Mv) Mv.Ordem = M.Ordem_Movimento))
+        End If
         If Documentos IsNot Nothing AndAlso (Somente_NFe_NFCe_Cupom_Fiscal OrElse Somente_Nota_Ao_Consumidor) Then
             Dim Modelos = If(Somente_Nota_Ao_Consumidor, {Classe_Movimento_Documentos_Fiscais.Modelo_Nota_Consumidor}, {"55", "65", Classe_Movimento_Documentos_Fiscais.Modelo_Cupom_Fiscal}).ToList()
             Consulta = Consulta.Where(Function(M) Documentos.Any(Function(D) D.Ordem_Movimento = M.Ordem_Movimento AndAlso Modelos.Contains(D.Modelo)))
@@ -202,12 +206,22 @@ Public Class Classe_Configuracoes_Filtros_Movimento
         End Set
     End Property
 
-    ''' <summary>The movement's total (Preco_Final_Somado; 0: any).</summary>
+    ''' <summary>The movement's total (Preco_Final_Somado; 0: any), compared as Comparacao_Valor says.</summary>
     Public Property Valor As Decimal
         Get
             Return Ler(0D)
         End Get
         Set(value As Decimal)
+            Gravar(value)
+        End Set
+    End Property
+
+    ''' <summary>How the total is compared with Valor: Igual, Superior, Inferior, or Todos (not at all).</summary>
+    Public Property Comparacao_Valor As String
+        Get
+            Return Ler("Igual")
+        End Get
+        Set(value As String)
             Gravar(value)
         End Set
     End Property
