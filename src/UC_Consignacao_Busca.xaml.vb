@@ -43,7 +43,7 @@ Public Class ConsignmentSearch
         InitializeComponent()
 
         ' This must follow InitializeComponent, because Produto is only assigned there.
-        _Detalhe_Prod_Serv_Busca = New Detalhe_Prod_Serv(Produto, "Estilo_Borda_Externa_Movimento", "Estilo_Expander_Busca_Movimento", False, True)
+        Detalhe_Prod_Serv_Busca = New Detalhe_Prod_Serv(Produto, "Estilo_Borda_Externa_Movimento", "Estilo_Expander_Busca_Movimento", False, True)
 
         ' Adicione qualquer inicialização após a chamada InitializeComponent().
     End Sub
