@@ -17,4 +17,19 @@ Public Class Retorno_Entrega_Testes
         Assert.Equal("Entregue Para", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Classe_Transporte_Retorno_Entrega.Validar(Date.Today, {Entregue, Sem_Recebedor})).Nome_Campo)
     End Sub
 
+    ''' <summary>The reason typed (or chosen) on the reason screen, written where its boxes bind, is put on the note; with none the refusal stays on Motivo.</summary>
+    <Fact>
+    Public Sub Motivo_Digitado_Ou_Escolhido_Vai_Para_A_Nota()
+        Dim Retorno As New Classe_Transporte_Retorno_Entrega
+        Dim Nota As New View_Movimento_Entrega With {.Sequencia = 102, .Entregue_Para = "Maria"}
+        Campos_Ligados_Testes.Escrever(Retorno, Campos_Ligados_Testes.Caminho("Tela_Motivo_Info", "Valor_Outro_Motivo", "Text"), "cliente ausente")
+        Retorno.Altera_Para_Nao_Entregue({Nota})
+        Assert.Equal("cliente ausente", Nota.Motivo)
+        Campos_Ligados_Testes.Escrever(Retorno, Campos_Ligados_Testes.Caminho("Tela_Motivo_Info", "Valor_Motivo_Retorno", "SelectedValue"), "Recusado")
+        Retorno.Altera_Para_Nao_Entregue({Nota})
+        Assert.Equal("Recusado", Nota.Motivo)
+        Dim Sem_Motivo As New Classe_Transporte_Retorno_Entrega
+        Assert.Equal("Motivo", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Sem_Motivo.Altera_Para_Nao_Entregue({Nota})).Nome_Campo)
+    End Sub
+
 End Class
