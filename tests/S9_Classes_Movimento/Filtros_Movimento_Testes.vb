@@ -69,4 +69,43 @@ Public Class Filtros_Movimento_Testes
         Assert.Equal({1}, Ordens(Filtrado))
     End Sub
 
+    ''' <summary>What is typed in the movement's OBSERVACOES box (a sale's and an entry's) is the observation the search's Observacao filter reads.</summary>
+    <Fact>
+    Public Sub Observacao_Digitada_No_Movimento_E_A_Que_A_Busca_Le()
+        Dim Pesquisas = {New View_Movimento_Pesquisa With {.Ordem_Movimento = 1, .Entrada_Saida = "S", .Tipo = "VND"}}.AsQueryable()
+        For Each Caixa In {"Texto_Observacoes", "Texto_Observacoes_Entrada"}
+            Dim Venda As New Movimento With {.Ordem = 1}
+            Campos_Ligados_Testes.Escrever(Venda, Campos_Ligados_Testes.Caminho("MovementScreenBase", Caixa, "Text").Replace("Controlador_Movimento.Linha.", ""), "entregar pela manha")
+            Dim Filtrado = Filtro()
+            Filtrado.Observacao = "manha"
+            Assert.Equal({1}, Filtrado.Filtrar(Pesquisas, "", Nothing, Nothing, {Venda}.AsQueryable()).Select(Function(M) M.Ordem_Movimento))
+        Next
+    End Sub
+
+    ''' <summary>The reference typed in the sale's REFERENCIA INTERNA box is kept with the movement, and the search's Ref. Interna box finds it.</summary>
+    <Fact>
+    Public Sub Referencia_Interna_Digitada_Na_Venda_E_A_Que_A_Busca_Acha()
+        Dim Pesquisas = {1, 2}.Select(Function(O) New View_Movimento_Pesquisa With {.Ordem_Movimento = O, .Entrada_Saida = "S", .Tipo = "VND"}).ToList().AsQueryable()
+        Dim Venda As New Movimento With {.Ordem = 1}
+        Campos_Ligados_Testes.Escrever(Venda, Campos_Ligados_Testes.Caminho("MovementScreenBase", "Referencia_Interna", "Text").Replace("Controlador_Movimento.Linha.", ""), "PED-778")
+        Dim Filtrado = Filtro()
+        Campos_Ligados_Testes.Escrever(Filtrado, Campos_Ligados_Testes.Caminho("uc_movimento_busca_filtro_basico", "Ref_Interna", "Text").Replace("Controlador_Filtros.", ""), "778")
+        Dim Movimentos = {Venda, New Movimento With {.Ordem = 2, .Documento = ""}}.AsQueryable()
+        Assert.Equal({1}, Filtrado.Filtrar(Pesquisas, "", Nothing, Nothing, Movimentos).Select(Function(M) M.Ordem_Movimento))
+    End Sub
+
+    ''' <summary>The value filter compares the total as the radio checked says (its option written where it binds): 35,00 and 10,00 against 20,00.</summary>
+    <Fact>
+    Public Sub Valor_Compara_Como_Diz_O_Radio_Marcado()
+        Dim Pesquisas = {1, 2}.Select(Function(O) New View_Movimento_Pesquisa With {.Ordem_Movimento = O, .Entrada_Saida = "S", .Tipo = "VND"}).ToList().AsQueryable()
+        Dim Movimentos = {New Movimento With {.Ordem = 1, .Preco_Final_Somado = 35D}, New Movimento With {.Ordem = 2, .Preco_Final_Somado = 10D}}.AsQueryable()
+        Dim Filtrado = Filtro()
+        Filtrado.Valor = 20D
+        For Each Caso In {({1}, "Superior"), ({2}, "Inferior"), ({1, 2}, "Todos")}
+            Dim Radio = CStr(XElement.Parse(Campos_Ligados_Testes.Fonte("uc_movimento_busca_filtro_basico.xaml")).Descendants().Single(Function(E) CStr(E.Attribute("{http://schemas.microsoft.com/winfx/2006/xaml}Name")) = Caso.Item2).Attribute("IsChecked"))
+            Campos_Ligados_Testes.Escrever(Filtrado, Campos_Ligados_Testes.Caminho_Da_Ligacao(Radio).Replace("Controlador_Filtros.", ""), Text.RegularExpressions.Regex.Match(Radio, "ConverterParameter=(\w+)").Groups(1).Value)
+            Assert.Equal(Caso.Item1, Filtrado.Filtrar(Pesquisas, "", Nothing, Nothing, Movimentos).Select(Function(M) M.Ordem_Movimento))
+        Next
+    End Sub
+
 End Class
