@@ -228,6 +228,10 @@ Public Class DocumentRegistrationScreen
 
         Via = GravarLogVia(Enumerador.Tela_Origem_Logs.Carrega_Documento, Ambiente.Usuario_Atual.Instancia.Ordem)
 
+        ' The permissions panel is made on its first read: read here, on the screen's thread, since a
+        ' screen opened from the search comes here with no Novo before.
+        Dim Permissoes = UC_Permissoes
+
         ' The lookup runs off the UI thread. The not-found branch goes back to the UI thread
         ' through Dispatcher.BeginInvoke before touching controls.
         Await Task.Run(Sub()
