@@ -21,4 +21,37 @@ Public Class Cotacoes_Testes
         Assert.Matches("create table \[dbo\]\.\[Cotacoes\] \([^;]*\[Cotacao\] \[decimal\]\(18, 4\)", Sem_Servidor.Esquema)
     End Sub
 
+    <Fact>
+    Public Sub Data_Sem_Cotacao_Busca_Uma_Vez_E_Grava_A_Cotacao_Digitada()
+        ' The date box shows Linha.Data; its handler, on each change, puts its date in the row and searches a new one.
+        Dim Buscas = 0
+        Dim Gravacao = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Cotacoes As New Classe_Cotacoes, Caixa As Date?, Ultima As Date?
+                Dim Data_Mudou = Sub()
+                                     If Cotacoes.Linha IsNot Nothing Then Cotacoes.Linha.Data = Caixa
+                                     If Ultima = Caixa Then Exit Sub
+                                     Ultima = Caixa
+                                     If Caixa Is Nothing OrElse Buscas = 5 Then Exit Sub
+                                     Buscas += 1
+                                     Cotacoes.Acha1(Caixa.Value)
+                                 End Sub
+                Dim Mostrar As ComponentModel.PropertyChangedEventHandler = Sub(S, E)
+                                                                                If E.PropertyName = "Linha" AndAlso Cotacoes.Linha IsNot Nothing Then AddHandler Cotacoes.Linha.PropertyChanged, Mostrar
+                                                                                If Nullable.Equals(Caixa, Cotacoes.Linha?.Data) Then Exit Sub
+                                                                                Caixa = Cotacoes.Linha?.Data
+                                                                                Data_Mudou()
+                                                                            End Sub
+                AddHandler Cotacoes.PropertyChanged, Mostrar
+                Cotacoes.Detalhe_Moeda.Valor_Chave = 3
+                Caixa = #3/10/2026#
+                Data_Mudou()
+                Cotacoes.Linha.Cotacao = 5.1234D
+                Cotacoes.Gravar_Linha()
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Moedas", {New Moedas With {.Ordem = 3, .Codigo = 3, .Nome = "Euro"}}}})
+
+        Assert.Equal(1, Buscas)
+        Assert.Equal({3, #3/10/2026#, 5.1234D}, {"Ordem_Moeda", "Data", "Cotacao"}.Select(Function(C) Gravacao.Inserida("Cotacoes")(C)))
+    End Sub
+
 End Class

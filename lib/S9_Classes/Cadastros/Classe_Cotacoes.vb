@@ -61,7 +61,9 @@ Public Class Classe_Cotacoes
         If Ordem_Moeda <> 0 AndAlso Acha1(Function(C) C.Ordem_Moeda = Ordem_Moeda AndAlso C.Data = Dia, Nothing, True) Then Return True
 
         Dim Cotacao_Digitada = If(Linha Is Nothing, 0D, Linha.Cotacao)
-        MyBase.Nova_Linha()
+        ' A new row the search kept already holds the currency and the date the date box shows: it stays current, as
+        ' a blank one made current would empty the box bound to its date, and the date set again would search again.
+        If Not Linha_Nova Then MyBase.Nova_Linha()
         Linha.Ordem_Moeda = Ordem_Moeda
         Linha.Data = Dia
         Linha.Cotacao = Cotacao_Digitada
