@@ -76,11 +76,11 @@ Public Class Compromissos_Testes
                                                  Compromissos = New Classe_Compromissos With {.Data_Selecionada = #3/10/2026#}
                                                  Compromissos.Nova_Linha()
                                              End Sub)
-        Dim Inicio = Compromissos.Linha.Hora_Inicial.Value
+        Dim Depois = Date.Now
+        ' The half hour the clock showed when the appointment was made (before or after midnight) on the day shown.
+        Dim Meia_Hora = Function(Relogio As Date) New Date(2026, 3, 10, Relogio.Hour, (Relogio.Minute \ 30) * 30, 0)
 
-        Assert.Equal(#3/10/2026#, Inicio.Date)
-        Assert.Equal(0, Inicio.Minute Mod 30)
-        Assert.InRange(Inicio.TimeOfDay, Antes.TimeOfDay - TimeSpan.FromMinutes(30), Date.Now.TimeOfDay)
+        Assert.Contains(Compromissos.Linha.Hora_Inicial.Value, {Meia_Hora(Antes), Meia_Hora(Depois)})
     End Sub
 
     <Fact>
