@@ -13,7 +13,7 @@ Public Class Tela_Movimento_Saida_Fiscal
     ''' As an Async Sub, its exceptions go to the WPF dispatcher and never reach the caller.
     ''' </summary>
     Protected Overrides Async Sub Depois_Calcula_Acrescimo_Desconto()
-        If _Tipo_Tela = Telas_Movimento.Saida_Fiscal Then
+        If Controlador_Movimento.Emite_Cupom_Fiscal Then
             If Not Impressora_Fiscal.Instancia.Verifica_Comunicacao(False) Then
                 Throw New Exception("Alteração não permitida. ECF sem comunicação.")
             End If

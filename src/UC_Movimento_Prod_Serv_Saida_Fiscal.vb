@@ -28,9 +28,9 @@ Public Class UC_Movimento_Prod_Serv_Saida_Fiscal
 #Region "Métodos"
 
     Protected Overrides Function Criar_Cabecalho_Prod_Serv() As UC_Movimento_Prod_Serv_Cabecalho
-        ' Only Saida_Fiscal gets the ECF header. Every other screen type gets the generic fiscal
+        ' Only Saida_Fiscal, on a computer with a fiscal printer, gets the ECF header. Every other screen gets the generic fiscal
         ' header.
-        If Tela_Pai.Tipo_Tela = Enumerador.Movimento.Telas.Telas_Movimento.Saida_Fiscal Then
+        If Tela_Pai.Tipo_Tela = Enumerador.Movimento.Telas.Telas_Movimento.Saida_Fiscal AndAlso Impressora_Fiscal.Configurado Then
             Return New UC_Movimento_Prod_Serv_Cabecalho_Saida_ECF_Fiscal(Tela_Pai,
                                                                  Instanciar_Configuracoes_Prod_Serv_Cabecalho,
                                                                  Tela_Pai.Tela_Raiz,
