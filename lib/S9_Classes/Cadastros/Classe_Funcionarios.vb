@@ -378,7 +378,10 @@ Public Class Classe_Funcionarios
     ''' <summary>The customer/supplier register of the employee (Ordem_Cli_For).</summary>
     Public ReadOnly Property Detalhe_Cli_For As Detalhes_Sub_Tabela(Of Cli_For)
         Get
-            If _Detalhe_Cli_For Is Nothing Then _Detalhe_Cli_For = New Detalhes_Sub_Tabela(Of Cli_For)(Conexao, "Codigo", "Nome", "Ordem")
+            If _Detalhe_Cli_For Is Nothing Then
+                _Detalhe_Cli_For = New Detalhes_Sub_Tabela(Of Cli_For)(Conexao, "Codigo", "Nome", "Ordem")
+                If Linha IsNot Nothing Then _Detalhe_Cli_For.Valor_Salvar = Linha.Ordem_Cli_For
+            End If
             Return _Detalhe_Cli_For
         End Get
     End Property
@@ -404,14 +407,14 @@ Public Class Classe_Funcionarios
         Return If(Linha Is Nothing, 0, Linha.Ordem)
     End Function
 
-    ''' <summary>Another row becomes current: the lists bound to it are read again when next shown, its supplier (Detalhe_Cli_For) at once.</summary>
+    ''' <summary>Another row becomes current: the lists bound to it are read again when next shown, its supplier (Detalhe_Cli_For), once made, at once.</summary>
     Public Overrides Property Linha As Funcionarios
         Get
             Return MyBase.Linha
         End Get
         Set(value As Funcionarios)
             MyBase.Linha = value
-            Detalhe_Cli_For.Valor_Salvar = If(value Is Nothing, 0, value.Ordem_Cli_For)
+            If _Detalhe_Cli_For IsNot Nothing Then _Detalhe_Cli_For.Valor_Salvar = If(value Is Nothing, 0, value.Ordem_Cli_For)
             For Each Nome In {"Controlador_Segurancas", "Controlador_Permissoes", "Controlador_Situacoes_OS", "Controlador_Historico", "Controlador_Tab_Bloqueadas", "Lista_Caixas_Padrao", "Permite_Selecionar_Caixa_Detalhe",
                       "Comissao_Vendas_Padrao_Vista", "Comissao_Vendas_Padrao_Prazo", "Comissao_Servicos_Padrao_Vista", "Comissao_Vendas_2_Vista", "Comissao_Servicos_2_Vista"}
                 Envia_Propriedade_Alterada(Nome)
