@@ -744,7 +744,9 @@ Public MustInherit Class Classe_Movimento
         Controlador_Checkout.Tomar_Movimento(Linha.Ordem)
         Ler_Operacao_Pesquisa()
         Ler_Cli_For_Do_Movimento()
-        Limpar_Vendedor_2_Comissionado()
+        ' The second seller and commissioned chosen stay (an import reads the movement again); only missing ones start empty.
+        If Controlador_Vendedor_2.Linha Is Nothing Then Controlador_Vendedor_2.Nova_Linha()
+        If Controlador_Comissionado.Linha Is Nothing Then Controlador_Comissionado.Nova_Linha()
         Guardar_Linha_Original()
         If Linha.Ordem_Filial <> 0 AndAlso Controlador_Operacoes IsNot Nothing Then RaiseEvent Concluiu_Acha1_Operacao()
         Movimento_Alterado = False
