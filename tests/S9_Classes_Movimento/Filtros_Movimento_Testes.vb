@@ -86,12 +86,15 @@ Public Class Filtros_Movimento_Testes
     <Fact>
     Public Sub Referencia_Interna_Digitada_Na_Venda_E_A_Que_A_Busca_Acha()
         Dim Pesquisas = {1, 2}.Select(Function(O) New View_Movimento_Pesquisa With {.Ordem_Movimento = O, .Entrada_Saida = "S", .Tipo = "VND"}).ToList().AsQueryable()
-        Dim Venda As New Movimento With {.Ordem = 1}
+        Dim Venda As New Movimento With {.Ordem = 1, .Observacao = ""}
         Campos_Ligados_Testes.Escrever(Venda, Campos_Ligados_Testes.Caminho("MovementScreenBase", "Referencia_Interna", "Text").Replace("Controlador_Movimento.Linha.", ""), "PED-778")
         Dim Filtrado = Filtro()
         Campos_Ligados_Testes.Escrever(Filtrado, Campos_Ligados_Testes.Caminho("uc_movimento_busca_filtro_basico", "Ref_Interna", "Text").Replace("Controlador_Filtros.", ""), "778")
-        Dim Movimentos = {Venda, New Movimento With {.Ordem = 2, .Documento = ""}}.AsQueryable()
+        Dim Movimentos = {Venda, New Movimento With {.Ordem = 2, .Documento = "", .Observacao = ""}}.AsQueryable()
         Assert.Equal({1}, Filtrado.Filtrar(Pesquisas, "", Nothing, Nothing, Movimentos).Select(Function(M) M.Ordem_Movimento))
+        Dim Na_Venda = Filtro()
+        Campos_Ligados_Testes.Escrever(Na_Venda, Campos_Ligados_Testes.Caminho("UC_Movimento_Busca_Filtro_Cabecalho", "Obs_Ref_Interna", "Text").Replace("Controlador_Filtros.", ""), "PED")
+        Assert.Equal({1}, Na_Venda.Filtrar(Pesquisas, "", Nothing, Nothing, Movimentos).Select(Function(M) M.Ordem_Movimento))
     End Sub
 
     ''' <summary>The value filter compares the total as the radio checked says (its option written where it binds): 35,00 and 10,00 against 20,00.</summary>

@@ -97,7 +97,7 @@ Public Class Classe_Configuracoes_Filtros_Movimento
         For Each Tipo In Tipos_Operacao_Saida.Keys.Concat({"Ajuste_Estoque", "Gratis", "Entrega_VEF", "Outros"})
             CallByName(Me, "Tipo_Operacao_" & Tipo, CallType.Set, True)
         Next
-        Observacao = "" : Valor = 0 : Comparacao_Valor = "Igual" : Ref_Interna = ""
+        Observacao = "" : Valor = 0 : Comparacao_Valor = "Igual" : Ref_Interna = "" : Obs_Ref_Interna = ""
         Detalhe_1 = "" : Detalhe_2 = "" : Detalhe_3 = "" : Detalhe_4 = "" : Detalhe_5 = "" : Detalhe_6 = "" : Detalhe_7 = "" : Detalhe_8 = ""
     End Sub
 
@@ -147,6 +147,8 @@ Public Class Classe_Configuracoes_Filtros_Movimento
         Dim Texto_Observacao = If(Observacao, "").Trim, Valor_Movimento = Valor, Referencia = If(Ref_Interna, "").Trim
         If Texto_Observacao <> "" AndAlso Movimentos IsNot Nothing Then Consulta = Consulta.Where(Function(M) Movimentos.Any(Function(Mv) Mv.Ordem = M.Ordem_Movimento AndAlso Mv.Observacao.Contains(Texto_Observacao)))
         If Referencia <> "" AndAlso Movimentos IsNot Nothing Then Consulta = Consulta.Where(Function(M) Movimentos.Any(Function(Mv) Mv.Ordem = M.Ordem_Movimento AndAlso Mv.Documento.Contains(Referencia)))
+        Dim Obs_Ref = If(Obs_Ref_Interna, "").Trim
+        If Obs_Ref <> "" AndAlso Movimentos IsNot Nothing Then Consulta = Consulta.Where(Function(M) Movimentos.Any(Function(Mv) Mv.Ordem = M.Ordem_Movimento AndAlso (Mv.Observacao.Contains(Obs_Ref) OrElse Mv.Documento.Contains(Obs_Ref))))
         If Valor_Movimento <> 0 AndAlso Movimentos IsNot Nothing AndAlso Comparacao_Valor <> "Todos" Then
             Dim Com_Valor = If(Comparacao_Valor = "Superior", Movimentos.Where(Function(Mv) Mv.Preco_Final_Somado > Valor_Movimento),
                                If(Comparacao_Valor = "Inferior", Movimentos.Where(Function(Mv) Mv.Preco_Final_Somado < Valor_Movimento), Movimentos.Where(Function(Mv) Mv.Preco_Final_Somado = Valor_Movimento)))
@@ -228,6 +230,16 @@ Public Class Classe_Configuracoes_Filtros_Movimento
 
     ''' <summary>Text the movement's internal reference (Documento) must hold (empty: any).</summary>
     Public Property Ref_Interna As String
+        Get
+            Return Ler("")
+        End Get
+        Set(value As String)
+            Gravar(value)
+        End Set
+    End Property
+
+    ''' <summary>Text the movement's observation or internal reference must hold (empty: any): the one box of the sales search's header for both.</summary>
+    Public Property Obs_Ref_Interna As String
         Get
             Return Ler("")
         End Get
