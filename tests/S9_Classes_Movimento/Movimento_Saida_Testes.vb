@@ -502,6 +502,9 @@ Public Class Movimento_Saida_Testes
                     Dim Venda As New Classe_Movimento_Saida_Tela_Saida(True)
                     If Lida Then Assert.True(Venda.Acha1(1L)) Else Venda.Nova_Linha()
                     Assert.Equal({0, 0}, {Venda.Controlador_Vendedor_2.Linha.Ordem, Venda.Controlador_Comissionado.Linha.Ordem})
+                    ' Read again (as an import does), it keeps the commissioned chosen.
+                    Venda.Controlador_Comissionado.Linha = New Cli_For With {.Ordem = 2}
+                    If Lida Then Assert.True(Venda.Acha1(1L)) : Assert.Equal(2, Venda.Controlador_Comissionado.Linha.Ordem)
                 Next
             End Sub, New Dictionary(Of String, IEnumerable) From {{"Movimento", {New Movimento With {.Ordem = 1, .Sequencia = 101, .Ordem_Filial = 3, .Entrada_Saida = "S"}}}})
     End Sub

@@ -728,6 +728,7 @@ Public MustInherit Class Classe_Movimento
     ''' note the screen holds the movement's own (Inicializa_Nota_Consumidor).
     ''' </summary>
     Public Overrides Function Acha1(Ordem As Long, Optional Incluir As String() = Nothing, Optional Novo_Contexto As Boolean = False) As Boolean
+        Dim Ordem_Lida = If(Linha Is Nothing, 0, Linha.Ordem)
         If Not MyBase.Acha1(Ordem, Incluir, Novo_Contexto) Then Return False
         _Controlador_DAV = Nothing
         ' The movement read asks its own exit date too, not the one the movement before was sent with.
@@ -744,9 +745,8 @@ Public MustInherit Class Classe_Movimento
         Controlador_Checkout.Tomar_Movimento(Linha.Ordem)
         Ler_Operacao_Pesquisa()
         Ler_Cli_For_Do_Movimento()
-        ' The second seller and commissioned chosen stay (an import reads the movement again); only missing ones start empty.
-        If Controlador_Vendedor_2.Linha Is Nothing Then Controlador_Vendedor_2.Nova_Linha()
-        If Controlador_Comissionado.Linha Is Nothing Then Controlador_Comissionado.Nova_Linha()
+        ' Read again (an import does so), the movement keeps the second seller and commissioned chosen.
+        If Linha.Ordem <> Ordem_Lida Then Limpar_Vendedor_2_Comissionado()
         Guardar_Linha_Original()
         If Linha.Ordem_Filial <> 0 AndAlso Controlador_Operacoes IsNot Nothing Then RaiseEvent Concluiu_Acha1_Operacao()
         Movimento_Alterado = False
