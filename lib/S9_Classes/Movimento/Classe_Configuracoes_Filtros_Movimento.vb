@@ -144,15 +144,22 @@ Public Class Classe_Configuracoes_Filtros_Movimento
             Consulta = Consulta.Where(Function(M) Itens.Any(Function(I) I.Ordem_Movimento = M.Ordem_Movimento AndAlso Not I.Linha_Excluida AndAlso If(I.Ordem_Prod_Serv, 0) = Produto AndAlso
                                                                 (Cor = 0 OrElse I.Ordem_Cor = Cor) AndAlso (Tamanho = 0 OrElse I.Ordem_Tamanho = Tamanho)))
         End If
-        Dim Texto_Observacao = If(Observacao, "").Trim, Valor_Movimento = Valor, Referencia = If(Ref_Interna, "").Trim
-        If Texto_Observacao <> "" AndAlso Movimentos IsNot Nothing Then Consulta = Consulta.Where(Function(M) Movimentos.Any(Function(Mv) Mv.Ordem = M.Ordem_Movimento AndAlso Mv.Observacao.Contains(Texto_Observacao)))
-        If Referencia <> "" AndAlso Movimentos IsNot Nothing Then Consulta = Consulta.Where(Function(M) Movimentos.Any(Function(Mv) Mv.Ordem = M.Ordem_Movimento AndAlso Mv.Documento.Contains(Referencia)))
-        Dim Obs_Ref = If(Obs_Ref_Interna, "").Trim
-        If Obs_Ref <> "" AndAlso Movimentos IsNot Nothing Then Consulta = Consulta.Where(Function(M) Movimentos.Any(Function(Mv) Mv.Ordem = M.Ordem_Movimento AndAlso (Mv.Observacao.Contains(Obs_Ref) OrElse Mv.Documento.Contains(Obs_Ref))))
-        If Valor_Movimento <> 0 AndAlso Movimentos IsNot Nothing AndAlso Comparacao_Valor <> "Todos" Then
-            Dim Com_Valor = If(Comparacao_Valor = "Superior", Movimentos.Where(Function(Mv) Mv.Preco_Final_Somado > Valor_Movimento),
-                               If(Comparacao_Valor = "Inferior", Movimentos.Where(Function(Mv) Mv.Preco_Final_Somado < Valor_Movimento), Movimentos.Where(Function(Mv) Mv.Preco_Final_Somado = Valor_Movimento)))
-            Consulta = Consulta.Where(Function(M) Com_Valor.Any(Function(Mv) Mv.Ordem = M.Ordem_Movimento))
+        If Movimentos IsNot Nothing Then
+            ' The observation, reference and value filters narrow the movements, then one subquery keeps the search's rows among them.
+            Dim Texto_Observacao = If(Observacao, "").Trim, Referencia = If(Ref_Interna, "").Trim, Obs_Ref = If(Obs_Ref_Interna, "").Trim, Valor_Movimento = Valor
+            Dim Filtrados = Movimentos
+            If Texto_Observacao <> "" Then Filtrados = Filtrados.Where(Function(Mv) Mv.Observacao.Contains(Texto_Observacao))
+            If Referencia <> "" Then Filtrados = Filtrados.Where(Function(Mv) Mv.Documento.Contains(Referencia))
+            If Obs_Ref <> "" Then Filtrados = Filtrados.Where(Function(Mv) Mv.Observacao.Contains(Obs_Ref) OrElse Mv.Documento.Contains(Obs_Ref))
+            If Valor_Movimento <> 0 Then
+                Select Case Comparacao_Valor
+                    Case "Todos"
+                    Case "Superior" : Filtrados = Filtrados.Where(Function(Mv) Mv.Preco_Final_Somado > Valor_Movimento)
+                    Case "Inferior" : Filtrados = Filtrados.Where(Function(Mv) Mv.Preco_Final_Somado < Valor_Movimento)
+                    Case Else : Filtrados = Filtrados.Where(Function(Mv) Mv.Preco_Final_Somado = Valor_Movimento)
+                End Select
+            End If
+            If Filtrados IsNot Movimentos Then Consulta = Consulta.Where(Function(M) Filtrados.Any(Function(Mv) Mv.Ordem = M.Ordem_Movimento))
         End If
         If Documentos IsNot Nothing AndAlso (Somente_NFe_NFCe_Cupom_Fiscal OrElse Somente_Nota_Ao_Consumidor) Then
             Dim Modelos = If(Somente_Nota_Ao_Consumidor, {Classe_Movimento_Documentos_Fiscais.Modelo_Nota_Consumidor}, {"55", "65", Classe_Movimento_Documentos_Fiscais.Modelo_Cupom_Fiscal}).ToList()
