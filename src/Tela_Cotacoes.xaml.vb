@@ -251,7 +251,7 @@ Public Class Tela_Cotacoes
         If _Ultima_Moeda = _Controlador_Cotacoes.Detalhe_Moeda.Valor_Salvar Then Exit Sub
 
 
-        _Ultima_Moeda = CType(Moeda.Text, Integer)
+        _Ultima_Moeda = _Controlador_Cotacoes.Detalhe_Moeda.Valor_Salvar
 
         Buscar_Cotacao()
     End Sub
