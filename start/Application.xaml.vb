@@ -11,6 +11,9 @@ Imports S9_Funcoes.Seguranca
 Class Application
 
     Private Sub Application_Startup(sender As Object, e As StartupEventArgs)
+        ' The screens' bindings convert numbers, currency and dates in the computer's culture, as their boxes show them
+        ' (WPF converts with the target's Language, en-US unless set).
+        FrameworkElement.LanguageProperty.OverrideMetadata(GetType(FrameworkElement), New FrameworkPropertyMetadata(Markup.XmlLanguage.GetLanguage(Globalization.CultureInfo.CurrentCulture.IetfLanguageTag)))
         Try
             Ler_Configuracoes()
             Carregar_Usuario_Filial_Caixa()

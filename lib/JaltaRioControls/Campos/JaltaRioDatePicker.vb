@@ -22,8 +22,6 @@ Public Class JaltaRioDatePicker
         _Popup.Child = _Calendario
         _Popup.PlacementTarget = Me
         MaxLength = 10
-        ' O texto ligado a uma data converte-se como o campo a mostra (na cultura do computador).
-        Language = System.Windows.Markup.XmlLanguage.GetLanguage(System.Globalization.CultureInfo.CurrentCulture.IetfLanguageTag)
     End Sub
 
     Public Shared ReadOnly Data_Selecionada_ChangedEvent As RoutedEvent = EventManager.RegisterRoutedEvent("Data_Selecionada_Changed", RoutingStrategy.Bubble, GetType(RoutedEventHandler), GetType(JaltaRioDatePicker))
