@@ -41,4 +41,22 @@ Public Class Busca_Cheques_Carnes_Testes
         Next
     End Sub
 
+    ''' <summary>
+    ''' The card take-out ticks the filter's emission dates and its date boxes are bound to them: slips of 01/03 and 05/03,
+    ''' 05/03 to 05/03 typed, find the one of 05/03.
+    ''' </summary>
+    <Fact>
+    Public Sub Datas_Da_Retirada_De_Cartoes_Buscam_So_As_Do_Periodo()
+        Dim Xaml = Campos_Ligados_Testes.Fonte("UC_Financeiro_Minha_Lista_Busca_Cartoes_Filtros.xaml")
+        Dim Contas = {New Financeiro_Contas With {.Ordem = 1, .Data_Emissao = #3/1/2026#},
+                      New Financeiro_Contas With {.Ordem = 2, .Data_Emissao = #3/5/2026#}}.AsQueryable()
+        Dim Filtro As New Classe_Financeiro_Contas_Filtros_v2 With {.Check_Emissao = True}
+        For Each Caixa In {"Data_Inicio", "Data_Fim"}
+            Dim Ligada = Regex.Match(Xaml, "x:Name=""" & Caixa & """[^>]*Data_Selecionada=""\{Binding Pesquisa_Filtro\.(\w+)\}""")
+            Assert.True(Ligada.Success, Caixa)
+            GetType(Classe_Financeiro_Contas_Filtros_v2).GetProperty(Ligada.Groups(1).Value).SetValue(Filtro, #3/5/2026#, Nothing)
+        Next
+        Assert.Equal({2}, Filtro.Aplicar(Contas).Select(Function(C) C.Ordem).ToArray())
+    End Sub
+
 End Class
