@@ -491,8 +491,8 @@ Public Class Movimento_Saida_Testes
     End Sub
 
     ''' <summary>
-    ''' A sale with no second seller or commissioned, new or read again, holds them as empty rows, which the item header reads
-    ''' to start the item after P1 (Confirma_Prod_Serv).
+    ''' A sale with no customer, sellers or commissioned, new or read again, holds them as empty rows, which the screen's
+    ''' item header reads when it is built and to start the item after P1 (Confirma_Prod_Serv).
     ''' </summary>
     <Fact>
     Public Sub Venda_Sem_Vendedor_2_Nem_Comissionado_Os_Tem_Em_Linhas_Vazias()
@@ -501,12 +501,35 @@ Public Class Movimento_Saida_Testes
                 For Each Lida In {False, True}
                     Dim Venda As New Classe_Movimento_Saida_Tela_Saida(True)
                     If Lida Then Assert.True(Venda.Acha1(1L)) Else Venda.Nova_Linha()
-                    Assert.Equal({0, 0}, {Venda.Controlador_Vendedor_2.Linha.Ordem, Venda.Controlador_Comissionado.Linha.Ordem})
+                    Assert.Equal({0, 0, 0, 0}, {Venda.Controlador_Cli_For.Linha.Ordem, Venda.Controlador_Vendedor_1.Linha.Ordem, Venda.Controlador_Vendedor_2.Linha.Ordem, Venda.Controlador_Comissionado.Linha.Ordem})
                     ' Read again (as an import does), it keeps the commissioned chosen.
                     Venda.Controlador_Comissionado.Linha = New Cli_For With {.Ordem = 2}
                     If Lida Then Assert.True(Venda.Acha1(1L)) : Assert.Equal(2, Venda.Controlador_Comissionado.Linha.Ordem)
                 Next
             End Sub, New Dictionary(Of String, IEnumerable) From {{"Movimento", {New Movimento With {.Ordem = 1, .Sequencia = 101, .Ordem_Filial = 3, .Entrada_Saida = "S"}}}})
+    End Sub
+
+    ''' <summary>
+    ''' Sale 1, with second seller 3 and an item of commissioned 5, read on a screen that held seller 7, holds its own (from
+    ''' which the item header starts its next item); sale 2, with none, read after it holds none.
+    ''' </summary>
+    <Fact>
+    Public Sub Venda_Lida_Tem_Os_Seus_Vendedores_E_Comissionado()
+        Dim Venda As Classe_Movimento_Saida_Tela_Saida = Nothing
+        Dim Pessoas = Function() {Venda.Controlador_Vendedor_1.Linha.Ordem, Venda.Controlador_Vendedor_2.Linha.Ordem, Venda.Controlador_Comissionado.Linha.Ordem}
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Venda = New Classe_Movimento_Saida_Tela_Saida(True)
+                Venda.Controlador_Vendedor_2.Linha = New Funcionarios With {.Ordem = 7}
+                Assert.True(Venda.Acha1(1L))
+            End Sub, New Dictionary(Of String, IEnumerable) From {
+            {"Movimento", {New Movimento With {.Ordem = 1, .Sequencia = 101, .Ordem_Filial = 3, .Entrada_Saida = "S", .Ordem_Vendedor2 = 3}}},
+            {"View_Movimento_Prod_Serv", {New View_Movimento_Prod_Serv With {.Ordem = 4, .Ordem_Movimento = 1, .Ordem_Comissionado = 5}}},
+            {"Funcionarios", {New Funcionarios With {.Ordem = 3}}}, {"Cli_For", {New Cli_For With {.Ordem = 5}}}})
+        Assert.Equal({0, 3, 5}, Pessoas())
+        Consultas_Traduzidas_Testes.Servidor(Sub() Assert.True(Venda.Acha1(2L)), New Dictionary(Of String, IEnumerable) From {
+            {"Movimento", {New Movimento With {.Ordem = 2, .Sequencia = 102, .Ordem_Filial = 3, .Entrada_Saida = "S"}}}})
+        Assert.Equal({0, 0, 0}, Pessoas())
     End Sub
 
     ''' <summary>

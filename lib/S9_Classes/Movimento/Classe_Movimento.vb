@@ -704,12 +704,16 @@ Public MustInherit Class Classe_Movimento
     End Sub
 
     ''' <summary>
-    ''' A movement with no second seller or commissioned holds them as empty rows (as the removal of the second seller
-    ''' does), from which the item header starts each next item.
+    ''' The movement's sellers are those its row holds and its commissioned the first one its items name, each read by its
+    ''' key; one it has none of (nor a customer) is an empty row (as the removal of the second seller leaves it), from which
+    ''' the screens and the item header start each next item.
     ''' </summary>
     Private Sub Limpar_Vendedor_2_Comissionado()
-        If Linha.Ordem_Vendedor2 = 0 Then Controlador_Vendedor_2.Nova_Linha()
-        If Linha.Ordem_Comissionado = 0 Then Controlador_Comissionado.Nova_Linha()
+        If Linha.Ordem_Cli_For = 0 Then Controlador_Cli_For.Nova_Linha()
+        If Linha.Ordem_Vendedor1 = 0 OrElse Not Controlador_Vendedor_1.Acha1(Linha.Ordem_Vendedor1) Then Controlador_Vendedor_1.Nova_Linha()
+        If Linha.Ordem_Vendedor2 = 0 OrElse Not Controlador_Vendedor_2.Acha1(Linha.Ordem_Vendedor2) Then Controlador_Vendedor_2.Nova_Linha()
+        Dim Ordem_Comissionado = Controlador_Itens.Lista_Sem_Excluidos.Select(Function(I) I.Linha_Banco_Dados.Ordem_Comissionado).FirstOrDefault(Function(C) C <> 0)
+        If Ordem_Comissionado = 0 OrElse Not Controlador_Comissionado.Acha1_Movimento_Ordem(Ordem_Comissionado) Then Controlador_Comissionado.Nova_Linha()
     End Sub
 
     ''' <summary>The note's exit date is asked again (Chama_Tela_Data_Saida).</summary>
