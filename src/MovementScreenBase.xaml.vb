@@ -357,10 +357,14 @@ Partial Public MustInherit Class MovementScreenBase
                 Controlador_Movimento.Controlador_Documentos_Fiscais.Inicializa_Nota_Consumidor()
             End If
         End If
-        If Controlador_Movimento.Controlador_Cli_For.Linha.Ordem <> Ordem_Cli_For Then
+        If Controlador_Movimento.Linha.Ordem_Cli_For <> Ordem_Cli_For Then
             ' CInt throws OverflowException when the order exceeds the Integer range.
             Controlador_Movimento.Inicia_Cli_For(CInt(Ordem_Cli_For))
         End If
+        ' The sellers and commissioned chosen are the movement's: its controllers hold them for each next item.
+        If Ordem_Vendedor_1 <> 0 Then Controlador_Movimento.Troca_Vendedor1(Ordem_Vendedor_1)
+        If Ordem_Vendedor_2 <> 0 Then Controlador_Movimento.Troca_Vendedor2(Ordem_Vendedor_2)
+        If Ordem_Comissionado <> 0 Then Controlador_Movimento.Troca_Comissionado(Ordem_Comissionado)
         Prepara_Tela(Ordem_Vendedor_1, Codigo_Vendedor_1, Nome_Vendedor_1, Ordem_Tabela_Preco, Ordem_Vendedor_2, Codigo_Vendedor_2, Nome_Vendedor_2, Ordem_Comissionado, Codigo_Comissionado, Nome_Comissionado, Ordem_Caixa)
         Prepara_Aba_Financeiro()
         S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(_UC_Movimento_Inicio, 300, 0, True, AddressOf ShowScreensAfterMovementStart, False, Nothing)
