@@ -371,6 +371,29 @@ Public Class Movimento_Saida_Testes
     End Sub
 
     ''' <summary>
+    ''' Sale 101 (P1, price table 4) typed in the number box of the sale screen after Novo (seller chosen): the item header
+    ''' finds a new item ready with the sale's table, which is refused with quantity 0 and with 1 is added after P1.
+    ''' </summary>
+    <Fact>
+    Public Sub Venda_Lida_Pelo_Numero_Recebe_Novos_Itens()
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Venda As New Classe_Movimento_Saida_Tela_Saida(True)
+                Venda.Nova_Linha()
+                Venda.Controlador_Vendedor_1.Linha = New Funcionarios With {.Ordem = 7}
+                Assert.True(Venda.Editar_Ordem("101", True, False, 0, True).Result)
+                Dim P2 = Venda.Controlador_Itens.Linha
+                Assert.Equal({0, 0, 4}, {P2.Linha_Banco_Dados.Ordem, P2.Linha_Banco_Dados.Numero_Linha, P2.Linha_Banco_Dados.Ordem_Tabela_Preco})
+                Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Incorreto)(Sub() Venda.Adiciona_Prod_Serv(True))
+                P2.Quantidade = 1D
+                Venda.Adiciona_Prod_Serv(True)
+                Assert.Equal({1, 2}, Venda.Controlador_Itens.Lista_Sem_Excluidos.Select(Function(I) I.Linha_Banco_Dados.Numero_Linha))
+            End Sub, New Dictionary(Of String, IEnumerable) From {
+                {"Movimento", {New Movimento With {.Ordem = 1, .Sequencia = 101, .Entrada_Saida = "S", .Ordem_Tabela_Preco = 4}}},
+                {"View_Movimento_Prod_Serv", {New View_Movimento_Prod_Serv With {.Ordem = 11, .Ordem_Movimento = 1, .Numero_Linha = 1, .Quantidade = 1D}}}})
+    End Sub
+
+    ''' <summary>
     ''' Two sales in a row on one screen, the second new or a saved one opened from the search (Reaberta): the second's
     ''' NF-e asks its own exit date, not the first's 21/12 15:45.
     ''' </summary>

@@ -1454,6 +1454,11 @@ Public MustInherit Class Classe_Movimento
         Dim Achou = Acha1(Valor, Novo_Contexto, Not Usar_Ordem)
         If Not Achou Then Return Task.FromResult(False)
         If Somente_Leitura Then Controlador_Checkout.Fechou_Movimento(Linha.Ordem)
+        ' Its next item starts as on a new movement, from its price table, sellers and commissioned (Prepara_Tela).
+        Controlador_Itens.Nova_Linha()
+        Controlador_Itens.Inicializa_Padroes_Linha(Linha.Ordem_Tabela_Preco, Controlador_Vendedor_1.Linha.Ordem, Controlador_Vendedor_2.Linha.Ordem, Controlador_Comissionado.Linha.Ordem,
+                                                   Controlador_Vendedor_1.Linha.Codigo, Controlador_Vendedor_1.Linha.Nome, Controlador_Vendedor_2.Linha.Codigo, Controlador_Vendedor_2.Linha.Nome,
+                                                   Controlador_Comissionado.Linha.Codigo, Controlador_Comissionado.Linha.Nome)
         Dim Codigo = If(Procura_Codigo, "").ToString()
         If Codigo <> "" AndAlso Codigo <> "0" Then
             Dim Item = Controlador_Itens.Lista_Sem_Excluidos.FirstOrDefault(Function(I) I.Linha_Banco_Dados.Codigo = Codigo)
