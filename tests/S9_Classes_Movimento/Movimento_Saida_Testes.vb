@@ -277,6 +277,23 @@ Public Class Movimento_Saida_Testes
     End Sub
 
     ''' <summary>
+    ''' A sale whose sellers the screen took by default (held by their controllers only, as the settings' or the customer's
+    ''' sellers are taken) is written with them, so that, read again, its next items take them; one chosen stays.
+    ''' </summary>
+    <Fact>
+    Public Sub Venda_Gravada_Leva_Os_Vendedores_Padrao()
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                                Dim Venda As New Classe_Movimento_Saida_Tela_Saida
+                                                                Venda.Nova_Linha()
+                                                                Venda.Linha.Ordem_Vendedor2 = 3
+                                                                Venda.Controlador_Vendedor_1.Linha = New Funcionarios With {.Ordem = 7}
+                                                                Venda.Controlador_Vendedor_2.Linha = New Funcionarios With {.Ordem = 8}
+                                                                Venda.Gravar()
+                                                            End Sub)
+        Assert.Equal({7, 3}, {CInt(Servidor.Inserida("Movimento")("Ordem_Vendedor1")), CInt(Servidor.Inserida("Movimento")("Ordem_Vendedor2"))})
+    End Sub
+
+    ''' <summary>
     ''' Deleting a written sale removes, with the sale, its two items and its search row (which the movement search lists),
     ''' in one save.
     ''' </summary>

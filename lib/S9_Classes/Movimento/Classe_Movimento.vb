@@ -699,7 +699,7 @@ Public MustInherit Class Classe_Movimento
         If _Controlador_Operacoes IsNot Nothing AndAlso _Controlador_Operacoes.Linha IsNot Nothing Then Linha.Tipo_Operacao = _Controlador_Operacoes.Linha.Tipo
         Controlador_Itens.Controlador_Movimento = Me
         Controlador_Itens.Inicia_Lista_Editavel()
-        Limpar_Vendedor_2_Comissionado()
+        Ler_Vendedores_Comissionado()
         Movimento_Alterado = False
     End Sub
 
@@ -708,7 +708,7 @@ Public MustInherit Class Classe_Movimento
     ''' key; one it has none of (nor a customer) is an empty row (as the removal of the second seller leaves it), from which
     ''' the screens and the item header start each next item.
     ''' </summary>
-    Private Sub Limpar_Vendedor_2_Comissionado()
+    Private Sub Ler_Vendedores_Comissionado()
         If Linha.Ordem_Cli_For = 0 Then Controlador_Cli_For.Nova_Linha()
         If Linha.Ordem_Vendedor1 = 0 OrElse Not Controlador_Vendedor_1.Acha1(Linha.Ordem_Vendedor1) Then Controlador_Vendedor_1.Nova_Linha()
         If Linha.Ordem_Vendedor2 = 0 OrElse Not Controlador_Vendedor_2.Acha1(Linha.Ordem_Vendedor2) Then Controlador_Vendedor_2.Nova_Linha()
@@ -750,7 +750,7 @@ Public MustInherit Class Classe_Movimento
         Ler_Operacao_Pesquisa()
         Ler_Cli_For_Do_Movimento()
         ' Read again (an import does so), the movement keeps the second seller and commissioned chosen.
-        If Linha.Ordem <> Ordem_Lida Then Limpar_Vendedor_2_Comissionado()
+        If Linha.Ordem <> Ordem_Lida Then Ler_Vendedores_Comissionado()
         Guardar_Linha_Original()
         If Linha.Ordem_Filial <> 0 AndAlso Controlador_Operacoes IsNot Nothing Then RaiseEvent Concluiu_Acha1_Operacao()
         Movimento_Alterado = False
@@ -782,6 +782,9 @@ Public MustInherit Class Classe_Movimento
         Try
             Dim Erros = Controlador_Itens.Validar_Itens()
             If Erros.Count > 0 Then Throw Erros.Values.First
+            ' The sellers the screen took by default (the settings' or the customer's), held by their controllers only, are the movement's.
+            If Linha.Ordem_Vendedor1 = 0 Then Linha.Ordem_Vendedor1 = If(_Controlador_Vendedor_1?.Linha?.Ordem, 0)
+            If Linha.Ordem_Vendedor2 = 0 Then Linha.Ordem_Vendedor2 = If(_Controlador_Vendedor_2?.Linha?.Ordem, 0)
             Totalizar(Linha, Controlador_Itens.Lista_Sem_Excluidos)
             If Linha_Nova Then
                 If Linha.Sequencia = 0 Then Linha.Sequencia = Proxima_Sequencia(Contexto_Linha.Set(Of Movimento)(), Linha.Ordem_Filial)
