@@ -646,18 +646,17 @@ Partial Public MustInherit Class UC_Movimento_Prod_Serv_Cabecalho
     ''' </summary>
     Protected Overridable Async Function Concluir_Adicionar(Adicionou_Na_Lista As Boolean, Linha_Edicao As Movimento_Item) As Task
         Await Task.Yield()
-        ' The next item's defaults start from the movement's own (as Confirma_Prod_Serv gives them); Retorna_Dados_* replace them.
-        Dim M = Controlador_Movimento, V1 = M.Controlador_Vendedor_1.Linha, V2 = M.Controlador_Vendedor_2.Linha, C = M.Controlador_Comissionado.Linha
-        Dim Tabela = M.Linha.Ordem_Tabela_Preco, Ordem_Vend1 = V1.Ordem, Ordem_Vend2 = V2.Ordem, Ordem_Com = C.Ordem
-        Dim Codigo_Vend1, Codigo_Vend2, Codigo_Com As Integer
-        Dim Nome_Vend1 = V1.Nome, Nome_Vend2 = V2.Nome, Nome_Com = C.Nome
+        Dim Tabela, Ordem_Vend1, Codigo_Vend1, Ordem_Vend2, Codigo_Vend2, Ordem_Com, Codigo_Com As Integer
+        Dim Nome_Vend1 = "", Nome_Vend2 = "", Nome_Com = ""
         Retorna_Dados_Tabela_Preco(Tabela)
         Retorna_Dados_Vendedor1(Ordem_Vend1, Codigo_Vend1, Nome_Vend1)
         Retorna_Dados_Vendedor2(Ordem_Vend2, Codigo_Vend2, Nome_Vend2)
         Retorna_Dados_Comissionado(Ordem_Com, Codigo_Com, Nome_Com)
-        Controlador_Movimento.Controlador_Itens.Inicializa_Padroes_Linha(Tabela, Ordem_Vend1, Ordem_Vend2, Ordem_Com,
-                                                                         If(Ordem_Vend1 = V1.Ordem, V1.Codigo, CStr(Codigo_Vend1)), Nome_Vend1, If(Ordem_Vend2 = V2.Ordem, V2.Codigo, CStr(Codigo_Vend2)), Nome_Vend2,
-                                                                         If(Ordem_Com = C.Ordem, C.Codigo, CStr(Codigo_Com)), Nome_Com)
+        ' What they leave empty is the movement's own, as Confirma_Prod_Serv gives it.
+        Dim M = Controlador_Movimento, V1 = M.Controlador_Vendedor_1.Linha, V2 = M.Controlador_Vendedor_2.Linha, C = M.Controlador_Comissionado.Linha
+        Controlador_Movimento.Controlador_Itens.Inicializa_Padroes_Linha(If(Tabela = 0, M.Linha.Ordem_Tabela_Preco, Tabela), If(Ordem_Vend1 = 0, V1.Ordem, Ordem_Vend1), If(Ordem_Vend2 = 0, V2.Ordem, Ordem_Vend2), If(Ordem_Com = 0, C.Ordem, Ordem_Com),
+                                                                         If(Ordem_Vend1 = 0, V1.Codigo, CStr(Codigo_Vend1)), If(Ordem_Vend1 = 0, V1.Nome, Nome_Vend1), If(Ordem_Vend2 = 0, V2.Codigo, CStr(Codigo_Vend2)), If(Ordem_Vend2 = 0, V2.Nome, Nome_Vend2),
+                                                                         If(Ordem_Com = 0, C.Codigo, CStr(Codigo_Com)), If(Ordem_Com = 0, C.Nome, Nome_Com))
         Busca_ProdServ.Text = ""
         Busca_ProdServ.Mensagem_Erro = ""
         Busca_ProdServ.Focus()
