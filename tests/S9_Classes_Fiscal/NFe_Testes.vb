@@ -413,11 +413,14 @@ Public Class NFe_Testes
                 Linhas("Operacoes") = {Operacoes(1)}
                 Venda.Controlador_Operacoes.Acha1_Movimento_Ordem(5)
                 Venda.Inicia_Cli_For(5)
+                Linhas("Funcionarios") = {New Funcionarios With {.Ordem = 2}}
+                Venda.Troca_Vendedor1(2)
                 Digitar(Venda, 0, Linhas)
                 Venda.Gravar()
                 Linhas("Operacoes") = {Operacoes(0)}
                 Linhas("View_Classe_Imposto_Operacao") = {Classes(0)}
                 Assert.Null(Venda.Efetua_Copia_Saida(Operacoes(0), True, False).Result)
+                Assert.Equal(2, Venda.Controlador_Vendedor_1.Linha.Ordem)
                 Venda.Gravar()
                 Assert.Contains("certificado", Assert.Throws(Of InvalidOperationException)(Sub() Venda.Controlador_Movimento_NFe.Gerar_NFe_Movimento(S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe)).Message)
                 Linhas("Operacoes") = {Operacoes(2)}

@@ -388,7 +388,7 @@ Public Class Movimento_Saida_Testes
     End Sub
 
     ''' <summary>
-    ''' Sale 101 (P1, price table 4) typed in the number box of the sale screen after Novo (seller chosen): the item header
+    ''' Sale 101 (P1 of code 101, price table 4) typed in the number box of the sale screen after Novo (seller chosen): the item header
     ''' finds a new item ready with the sale's table, which is refused with quantity 0 and with 1 is added after P1.
     ''' </summary>
     <Fact>
@@ -398,7 +398,7 @@ Public Class Movimento_Saida_Testes
                 Dim Venda As New Classe_Movimento_Saida_Tela_Saida(True)
                 Venda.Nova_Linha()
                 Venda.Controlador_Vendedor_1.Linha = New Funcionarios With {.Ordem = 7}
-                Assert.True(Venda.Editar_Ordem("101", True, False, 0, True).Result)
+                Assert.True(Venda.Editar_Ordem("101", True, False, "101", True).Result)
                 Dim P2 = Venda.Controlador_Itens.Linha
                 Assert.Equal({0, 0, 4}, {P2.Linha_Banco_Dados.Ordem, P2.Linha_Banco_Dados.Numero_Linha, P2.Linha_Banco_Dados.Ordem_Tabela_Preco})
                 Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Incorreto)(Sub() Venda.Adiciona_Prod_Serv(True))
@@ -407,7 +407,7 @@ Public Class Movimento_Saida_Testes
                 Assert.Equal({1, 2}, Venda.Controlador_Itens.Lista_Sem_Excluidos.Select(Function(I) I.Linha_Banco_Dados.Numero_Linha))
             End Sub, New Dictionary(Of String, IEnumerable) From {
                 {"Movimento", {New Movimento With {.Ordem = 1, .Sequencia = 101, .Entrada_Saida = "S", .Ordem_Tabela_Preco = 4}}},
-                {"View_Movimento_Prod_Serv", {New View_Movimento_Prod_Serv With {.Ordem = 11, .Ordem_Movimento = 1, .Numero_Linha = 1, .Quantidade = 1D}}}})
+                {"View_Movimento_Prod_Serv", {New View_Movimento_Prod_Serv With {.Ordem = 11, .Ordem_Movimento = 1, .Numero_Linha = 1, .Quantidade = 1D, .Codigo = "101"}}}})
     End Sub
 
     ''' <summary>

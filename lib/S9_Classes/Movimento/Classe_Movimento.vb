@@ -708,7 +708,7 @@ Public MustInherit Class Classe_Movimento
     ''' key; one it has none of (nor a customer) is an empty row (as the removal of the second seller leaves it), from which
     ''' the screens and the item header start each next item.
     ''' </summary>
-    Private Sub Ler_Vendedores_Comissionado()
+    Protected Sub Ler_Vendedores_Comissionado()
         If Linha.Ordem_Cli_For = 0 Then Controlador_Cli_For.Nova_Linha()
         If Linha.Ordem_Vendedor1 = 0 OrElse Not Controlador_Vendedor_1.Acha1(Linha.Ordem_Vendedor1) Then Controlador_Vendedor_1.Nova_Linha()
         If Linha.Ordem_Vendedor2 = 0 OrElse Not Controlador_Vendedor_2.Acha1(Linha.Ordem_Vendedor2) Then Controlador_Vendedor_2.Nova_Linha()
@@ -1449,7 +1449,7 @@ Public MustInherit Class Classe_Movimento
 
     ''' <summary>
     ''' Reads the movement to edit: by its key with Usar_Ordem, else by its number (Sequencia) in the
-    ''' current branch. The item whose code is Procura_Codigo (when given) becomes the current item.
+    ''' current branch; its next item starts ready.
     ''' Somente_Leitura reads it without taking it from another employee (Controlador_Checkout).
     ''' A number that finds nothing leaves the movement on screen as it was, its items included; the
     ''' movement found brings its own items in place of those (Limpar_Antes).
@@ -1466,11 +1466,6 @@ Public MustInherit Class Classe_Movimento
         Controlador_Itens.Inicializa_Padroes_Linha(Linha.Ordem_Tabela_Preco, Controlador_Vendedor_1.Linha.Ordem, Controlador_Vendedor_2.Linha.Ordem, Controlador_Comissionado.Linha.Ordem,
                                                    Controlador_Vendedor_1.Linha.Codigo, Controlador_Vendedor_1.Linha.Nome, Controlador_Vendedor_2.Linha.Codigo, Controlador_Vendedor_2.Linha.Nome,
                                                    Controlador_Comissionado.Linha.Codigo, Controlador_Comissionado.Linha.Nome)
-        Dim Codigo = If(Procura_Codigo, "").ToString()
-        If Codigo <> "" AndAlso Codigo <> "0" Then
-            Dim Item = Controlador_Itens.Lista_Sem_Excluidos.FirstOrDefault(Function(I) I.Linha_Banco_Dados.Codigo = Codigo)
-            If Item IsNot Nothing Then Controlador_Itens.Linha = Item
-        End If
         Return Task.FromResult(True)
     End Function
 
