@@ -143,7 +143,7 @@ Public Class Classe_Movimento_Saida_Tela_Saida_Fiscal
     ''' <summary>The text at the foot of the sale's coupon: the screen's footer message, and the sale's seller when the settings ask for it.</summary>
     Public Function Mensagem_Cupom_Fiscal() As String
         Dim Linhas As New List(Of String)
-        If Configuracoes_Movimento.FISCAL_IMPRIMIR_VENDEDOR AndAlso Controlador_Vendedor_1.Linha IsNot Nothing Then Linhas.Add("Vendedor: " & Controlador_Vendedor_1.Linha.Nome)
+        If Configuracoes_Movimento.FISCAL_IMPRIMIR_VENDEDOR AndAlso If(Controlador_Vendedor_1.Linha?.Ordem, 0) <> 0 Then Linhas.Add("Vendedor: " & Controlador_Vendedor_1.Linha.Nome)
         If Not String.IsNullOrWhiteSpace(Configuracoes_Movimento.FISCAL_MENSAGEM_RODAPE) Then Linhas.Add(Configuracoes_Movimento.FISCAL_MENSAGEM_RODAPE)
         Return String.Join(vbCrLf, Linhas)
     End Function

@@ -30,7 +30,7 @@ Public Class Classe_Movimento_Nota_Fiscal
     ''' <summary>The sale names the customer as its consumer (name, CPF or CNPJ, address) when it names none yet.</summary>
     Public Sub Identificar_Consumidor(Cli_For As Cli_For)
         Dim Linha = _Controlador_Movimento.Linha
-        If Linha Is Nothing OrElse Cli_For Is Nothing OrElse Not String.IsNullOrWhiteSpace(Linha.NFCE_Cupom_Documento_Cliente) Then Exit Sub
+        If Linha Is Nothing OrElse Cli_For Is Nothing OrElse Cli_For.Ordem = 0 OrElse Not String.IsNullOrWhiteSpace(Linha.NFCE_Cupom_Documento_Cliente) Then Exit Sub
         Linha.NFCE_Cupom_Nome_Cliente = Cli_For.Nome
         Linha.NFCE_Cupom_Documento_Cliente = If(String.IsNullOrWhiteSpace(Cli_For.CPF), Cli_For.CNPJ, Cli_For.CPF)
         Linha.NFCE_Cupom_Endereco_Cliente = Cli_For.Endereco
