@@ -452,7 +452,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 
         End If
 
-        If Me.Controlador_Movimento.Controlador_Cli_For.Linha.Ordem <> Ordem_Cli_For Then
+        If Me.Controlador_Movimento.Linha.Ordem_Cli_For <> Ordem_Cli_For Then
             Me.Controlador_Movimento.Inicia_Cli_For(Ordem_Cli_For)
         End If
 
