@@ -749,8 +749,13 @@ Public MustInherit Class Classe_Movimento
         Controlador_Checkout.Tomar_Movimento(Linha.Ordem)
         Ler_Operacao_Pesquisa()
         Ler_Cli_For_Do_Movimento()
-        ' Read again (an import does so), the movement keeps the second seller and commissioned chosen.
+        ' Read again (an import does so), the movement keeps the sellers and commissioned chosen.
         If Linha.Ordem <> Ordem_Lida Then Ler_Vendedores_Comissionado()
+        ' Its next item starts as on a new movement, from its price table, sellers and commissioned (Prepara_Tela).
+        Controlador_Itens.Nova_Linha()
+        Controlador_Itens.Inicializa_Padroes_Linha(Linha.Ordem_Tabela_Preco, Controlador_Vendedor_1.Linha.Ordem, Controlador_Vendedor_2.Linha.Ordem, Controlador_Comissionado.Linha.Ordem,
+                                                   Controlador_Vendedor_1.Linha.Codigo, Controlador_Vendedor_1.Linha.Nome, Controlador_Vendedor_2.Linha.Codigo, Controlador_Vendedor_2.Linha.Nome,
+                                                   Controlador_Comissionado.Linha.Codigo, Controlador_Comissionado.Linha.Nome)
         Guardar_Linha_Original()
         If Linha.Ordem_Filial <> 0 AndAlso Controlador_Operacoes IsNot Nothing Then RaiseEvent Concluiu_Acha1_Operacao()
         Movimento_Alterado = False
@@ -1449,7 +1454,7 @@ Public MustInherit Class Classe_Movimento
 
     ''' <summary>
     ''' Reads the movement to edit: by its key with Usar_Ordem, else by its number (Sequencia) in the
-    ''' current branch; its next item starts ready.
+    ''' current branch.
     ''' Somente_Leitura reads it without taking it from another employee (Controlador_Checkout).
     ''' A number that finds nothing leaves the movement on screen as it was, its items included; the
     ''' movement found brings its own items in place of those (Limpar_Antes).
@@ -1461,11 +1466,6 @@ Public MustInherit Class Classe_Movimento
         Dim Achou = Acha1(Valor, Novo_Contexto, Not Usar_Ordem)
         If Not Achou Then Return Task.FromResult(False)
         If Somente_Leitura Then Controlador_Checkout.Fechou_Movimento(Linha.Ordem)
-        ' Its next item starts as on a new movement, from its price table, sellers and commissioned (Prepara_Tela).
-        Controlador_Itens.Nova_Linha()
-        Controlador_Itens.Inicializa_Padroes_Linha(Linha.Ordem_Tabela_Preco, Controlador_Vendedor_1.Linha.Ordem, Controlador_Vendedor_2.Linha.Ordem, Controlador_Comissionado.Linha.Ordem,
-                                                   Controlador_Vendedor_1.Linha.Codigo, Controlador_Vendedor_1.Linha.Nome, Controlador_Vendedor_2.Linha.Codigo, Controlador_Vendedor_2.Linha.Nome,
-                                                   Controlador_Comissionado.Linha.Codigo, Controlador_Comissionado.Linha.Nome)
         Return Task.FromResult(True)
     End Function
 
