@@ -398,7 +398,7 @@ Public Class NFe_Testes
     End Sub
 
     ''' <summary>
-    ''' A quote (005, no CFOP) of P1 to C1 in SP turned into a sale of 001: its item takes the sale's CFOP and taxes (5102,
+    ''' A quote (005, no CFOP) of P1 to C1 in SP, seller 2, turned into a sale of 001 (its seller kept, its next item ready with it): its item takes the sale's CFOP and taxes (5102,
     ''' ICMS 00 at 18 %) and the sale's NF-e is built; given back in the sale's exchange, it takes the return's (003: 1202).
     ''' </summary>
     <Fact>
@@ -420,7 +420,7 @@ Public Class NFe_Testes
                 Linhas("Operacoes") = {Operacoes(0)}
                 Linhas("View_Classe_Imposto_Operacao") = {Classes(0)}
                 Assert.Null(Venda.Efetua_Copia_Saida(Operacoes(0), True, False).Result)
-                Assert.Equal(2, Venda.Controlador_Vendedor_1.Linha.Ordem)
+                Assert.Equal({2, 2, 0}, {Venda.Controlador_Vendedor_1.Linha.Ordem, Venda.Controlador_Itens.Linha.Linha_Banco_Dados.Ordem_Vendedor, Venda.Controlador_Itens.Linha.Linha_Banco_Dados.Numero_Linha})
                 Venda.Gravar()
                 Assert.Contains("certificado", Assert.Throws(Of InvalidOperationException)(Sub() Venda.Controlador_Movimento_NFe.Gerar_NFe_Movimento(S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe)).Message)
                 Linhas("Operacoes") = {Operacoes(2)}

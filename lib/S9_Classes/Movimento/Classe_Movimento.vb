@@ -716,6 +716,14 @@ Public MustInherit Class Classe_Movimento
         If Ordem_Comissionado = 0 OrElse Not Controlador_Comissionado.Acha1_Movimento_Ordem(Ordem_Comissionado) Then Controlador_Comissionado.Nova_Linha()
     End Sub
 
+    ''' <summary>The movement's next item starts as on a new movement, from its price table, sellers and commissioned (Prepara_Tela).</summary>
+    Protected Sub Iniciar_Proximo_Item()
+        Controlador_Itens.Nova_Linha()
+        Controlador_Itens.Inicializa_Padroes_Linha(Linha.Ordem_Tabela_Preco, Controlador_Vendedor_1.Linha.Ordem, Controlador_Vendedor_2.Linha.Ordem, Controlador_Comissionado.Linha.Ordem,
+                                                   Controlador_Vendedor_1.Linha.Codigo, Controlador_Vendedor_1.Linha.Nome, Controlador_Vendedor_2.Linha.Codigo, Controlador_Vendedor_2.Linha.Nome,
+                                                   Controlador_Comissionado.Linha.Codigo, Controlador_Comissionado.Linha.Nome)
+    End Sub
+
     ''' <summary>The note's exit date is asked again (Chama_Tela_Data_Saida).</summary>
     Private Sub Limpar_Hora_Saida_NFe()
         If _Controlador_Movimento_NFe Is Nothing Then Exit Sub
@@ -751,11 +759,7 @@ Public MustInherit Class Classe_Movimento
         Ler_Cli_For_Do_Movimento()
         ' Read again (an import does so), the movement keeps the sellers and commissioned chosen.
         If Linha.Ordem <> Ordem_Lida Then Ler_Vendedores_Comissionado()
-        ' Its next item starts as on a new movement, from its price table, sellers and commissioned (Prepara_Tela).
-        Controlador_Itens.Nova_Linha()
-        Controlador_Itens.Inicializa_Padroes_Linha(Linha.Ordem_Tabela_Preco, Controlador_Vendedor_1.Linha.Ordem, Controlador_Vendedor_2.Linha.Ordem, Controlador_Comissionado.Linha.Ordem,
-                                                   Controlador_Vendedor_1.Linha.Codigo, Controlador_Vendedor_1.Linha.Nome, Controlador_Vendedor_2.Linha.Codigo, Controlador_Vendedor_2.Linha.Nome,
-                                                   Controlador_Comissionado.Linha.Codigo, Controlador_Comissionado.Linha.Nome)
+        Iniciar_Proximo_Item()
         Guardar_Linha_Original()
         If Linha.Ordem_Filial <> 0 AndAlso Controlador_Operacoes IsNot Nothing Then RaiseEvent Concluiu_Acha1_Operacao()
         Movimento_Alterado = False

@@ -390,7 +390,7 @@ Public Class Classe_Movimento_Saida_Tela_Saida
             End If
             Inicia_Cli_For(Origem.Ordem_Cli_For)
             Dim Recusados = Importar_Itens(Itens, Nothing)
-            Ler_Vendedores_Comissionado()
+            Ler_Vendedores_Comissionado() : Iniciar_Proximo_Item()
             If Orcamento AndAlso Apagar_Orcamento Then
                 Dim Controlador_Orcamento As New Classe_Movimento_Saida_Tela_Saida(True)
                 If Controlador_Orcamento.Acha1(CLng(Origem.Ordem)) Then Controlador_Orcamento.Apagar_Linha()
@@ -478,7 +478,7 @@ Public Class Classe_Movimento_Saida_Tela_Saida
         If Ordem_Operacao <> 0 Then Controlador_Operacoes.Acha1_Movimento_Ordem(Ordem_Operacao)
         Inicia_Cli_For(Origem.Ordem_Cli_For)
         Dim Recusados = Importar_Itens(Itens, Nothing)
-        Ler_Vendedores_Comissionado()
+        Ler_Vendedores_Comissionado() : Iniciar_Proximo_Item()
         Return Recusados
     End Function
 #End Region
