@@ -17,6 +17,35 @@ Public Class NFSe_Testes
         Assert.Equal("", NFSe.Mensagem)
     End Sub
 
+    ''' <summary>
+    ''' The city's service: the RPS of a sale of a service (150,00, ISS 7,50) sent by its controller and its answer asked
+    ''' write on the sale's RPS the NFS-e number the city gave (its first, 1) and its verification code, authorised (A).
+    ''' </summary>
+    <Fact>
+    Public Sub RPS_Enviado_Recebe_O_Numero_Da_NFSe()
+        NFe_Testes.Na_Pasta_Do_Programa(
+            Sub(Pasta)
+                Dim Servico = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Tipos_Prod_Serv.Servico))
+                Dim Linhas As New Dictionary(Of String, IEnumerable) From {
+                    {"Movimento", {New Movimento With {.Ordem = 7, .Sequencia = 7}}},
+                    {"View_Movimento_Prod_Serv", {New View_Movimento_Prod_Serv With {.Ordem_Movimento = 7, .Tipo = Servico, .Nome = "Conserto", .Quantidade = 1, .Preco_Unitario = 150D}}},
+                    {"Movimento_Dados_NFSe", {New Movimento_Dados_NFSe With {.Ordem_Movimento = 7, .Item_Lista_Servico = "14.01", .Aliquota_ISS = 5D}}}}
+                Dim NFSe As Classe_Movimento_NFSe = Nothing
+                Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+                    Sub()
+                        S9_Ambiente.Ambiente.Filial_Atual.Instancia = New Filiais With {.Ordem = 3, .CNPJ = "12.345.678/0001-95"}
+                        NFSe = New Classe_Movimento_NFSe
+                        NFSe.Enviar_NFSe_Movimento(7)
+                        Linhas("View_Movimento_Resumo_NFSe") = {NFSe.Item_Selecionado}
+                        NFSe.Retorno()
+                    End Sub, Linhas)
+                Assert.Empty(NFSe.Lista_Erros)
+                Assert.Equal({"1", "A"}, {NFSe.Item_Selecionado.Numero_NFSe, NFSe.Item_Selecionado.Situacao})
+                Assert.Equal(9, NFSe.Item_Selecionado.Codigo_Verificacao.Length)
+                Assert.Contains("1", Servidor.Atualizada("View_Movimento_Resumo_NFSe").Values)
+            End Sub)
+    End Sub
+
     <Fact>
     Public Sub RPS_E_Montado_Dos_Servicos_Do_Movimento()
         Dim Nota As New View_Movimento_Resumo_NFSe With {.Numero_RPS = 15, .Data_Emissao = New Date(2024, 6, 3)}

@@ -1,3 +1,4 @@
+Imports System.Security.Cryptography.X509Certificates
 Imports System.Xml.Linq
 Imports S9_Ambiente.Enumerador.Movimento.NFe
 Imports S9_Classe_Dados
@@ -26,6 +27,44 @@ Public Class NFe_Testes
                                    "Y7mu/tK+v9L5qlNmwfD+aq17kKTwGdbr4/VsSw9pvawfBstJuIWEqI1fvRl1DTE8oivLyVeBJ/LyldbC1o4tZEBK8JMXDegkFg+13aFKsslzi3cXAw0xJTAjBgkqhkiG9w0BCRUxFgQU" &
                                    "09SEXy5ci0R33DOcHrG443gxth4wMTAhMAkGBSsOAwIaBQAEFFgywtjrYaJHBwmsni3gAR+UeylZBAgqeeB50kTtIQICCAA="), "teste")
     End Function
+
+    ''' <summary>Runs Acao with the program started from a new folder (its devices' and services' files there), given it; then removes it.</summary>
+    Friend Shared Sub Na_Pasta_Do_Programa(Acao As Action(Of String))
+        Dim Inicio = S9_Ambiente.Ambiente.Sistema.StartUpPath
+        Dim Pasta = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
+        IO.Directory.CreateDirectory(Pasta)
+        S9_Ambiente.Ambiente.Sistema.StartUpPath = Pasta
+        Try
+            Acao(Pasta)
+        Finally
+            S9_Ambiente.Ambiente.Sistema.StartUpPath = Inicio
+            IO.Directory.Delete(Pasta, True)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Runs Acao with the test certificate and its key installed in the store of the user who runs it, as a user installs
+    ''' his own (with Mono's certificate manager), and takes the certificate out again.
+    ''' </summary>
+    Friend Shared Sub Com_Certificado_Instalado(Acao As Action)
+        Dim Arquivo = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName() & ".pfx")
+        IO.File.WriteAllBytes(Arquivo, Certificado_Teste().Export(X509ContentType.Pfx, "teste"))
+        Using Instalacao = Process.Start(New ProcessStartInfo("certmgr", "-add -c -p teste My " & Arquivo) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Instalacao.StandardOutput.ReadToEnd()
+            Instalacao.WaitForExit()
+        End Using
+        Try
+            Acao()
+        Finally
+            IO.File.Delete(Arquivo)
+            Using Repositorio As New X509Store(StoreName.My, StoreLocation.CurrentUser)
+                Repositorio.Open(OpenFlags.ReadWrite)
+                For Each Instalado In Repositorio.Certificates.Find(X509FindType.FindByThumbprint, Certificado_Teste().Thumbprint, False)
+                    Repositorio.Remove(Instalado)
+                Next
+            End Using
+        End Try
+    End Sub
 
     ''' <summary>Each item with its NCM.</summary>
     Private Shared ReadOnly Com_NCM As Func(Of View_Movimento_Prod_Serv, Dados_Fiscais_Item) = Function(I) New Dados_Fiscais_Item With {.NCM = "96081000"}
@@ -506,6 +545,37 @@ Public Class NFe_Testes
         Dim XML = Classe_NFe_Inutilizacao.Montar_XML_Inutilizacao(Linha, "SP", "12345678000195", True)
         Assert.Equal("ID35241234567800019555001000000010000000012", XML.Descendants(N + "infInut").First().Attribute("Id").Value)
         Assert.Equal("INUTILIZAR", XML.Descendants(N + "xServ").First().Value)
+    End Sub
+
+    ''' <summary>
+    ''' The tax authority's service, the branch's certificate installed: numbers 10 to 12 of series 1 voided through the
+    ''' voiding controller are written with the protocol the SEFAZ gave; asked again, the SEFAZ refuses them (256), which
+    ''' the controller throws with its reason.
+    ''' </summary>
+    <Fact>
+    Public Sub Inutilizacao_E_Homologada_Pela_SEFAZ_Uma_Vez()
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {
+            {"Filiais_Certificados", {New Filiais_Certificados With {.Ordem_Filial = 3, .Nome = "Loja Teste", .Impressao_Digital = Certificado_Teste().Thumbprint}}}}
+        Dim Recusa As Exception = Nothing
+        Dim Servidor As Sem_Servidor = Nothing
+        Na_Pasta_Do_Programa(Sub(Pasta) Com_Certificado_Instalado(
+            Sub()
+                Servidor = Consultas_Traduzidas_Testes.Servidor(
+                    Sub()
+                        S9_Ambiente.Ambiente.Filial_Atual.Instancia = New Filiais With {.Ordem = 3, .UF = "SP", .CNPJ = "12345678000195"}
+                        For Each Vez In {1, 2}
+                            Dim Inutilizacao As New Classe_NFe_Inutilizacao(S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe)
+                            With Inutilizacao.Linha
+                                .Numero_Inicial = 10
+                                .Numero_Final = 12
+                                .Justificativa = "Numeração pulada por falha no sistema"
+                            End With
+                            If Vez = 1 Then Inutilizacao.Enviar_Inutilizacao() Else Recusa = Assert.Throws(Of InvalidOperationException)(Sub() Inutilizacao.Enviar_Inutilizacao())
+                        Next
+                    End Sub, Linhas)
+            End Sub))
+        Assert.Matches("^135[0-9]{2}0{9}1$", CStr(Servidor.Inserida("NFe_Inutilizacao")("Protocolo")))
+        Assert.Contains(": 256 - ", Recusa.Message)
     End Sub
 
     <Fact>

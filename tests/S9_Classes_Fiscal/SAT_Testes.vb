@@ -61,6 +61,46 @@ Public Class SAT_Testes
         Assert.Equal("52998224725", Info.Element("dest").Element("CPF").Value)
     End Sub
 
+    ''' <summary>
+    ''' The program's SAT, activated with the branch's code: the CF-e of a sale of P1 (10,00) sent by its controller is
+    ''' written as the sale's document (model 59, number 000001, the SAT's key, the CF-e completed with its total); sent
+    ''' again with another code in the branch's settings it is refused (06001); its cancellation marks the document.
+    ''' </summary>
+    <Fact>
+    Public Sub CFe_Da_Venda_E_Emitido_E_Cancelado_Pelo_SAT()
+        NFe_Testes.Na_Pasta_Do_Programa(
+            Sub(Pasta)
+                Dim Linhas = NFe_Testes.Cadastros_Venda()
+                Dim Configuracao As New Configuracao_SAT With {.Ordem = 1, .Ordem_Filial = 3, .Codigo_Ativacao = "12345678"}
+                Linhas("Configuracao_SAT") = {Configuracao}
+                Dim Venda As Classe_Movimento_Saida_Tela_Saida = Nothing
+                Dim Emissao = Consultas_Traduzidas_Testes.Servidor(
+                    Sub()
+                        Venda = NFe_Testes.Venda_A_C1()
+                        NFe_Testes.Digitar(Venda, 0, Linhas, Preco_Unitario:=10D)
+                        Venda.Controlador_Itens.Lista_Sem_Excluidos.Single().Linha_Banco_Dados.PIS_COFINS_CST = "49"
+                        Venda.Gravar()
+                        Venda.Controlador_Movimento_SAT.Enviar().Wait()
+                        Configuracao.Codigo_Ativacao = "87654321"
+                        Assert.Throws(Of AggregateException)(Sub() Venda.Controlador_Movimento_SAT.Enviar().Wait())
+                        Assert.Equal("06001", Venda.Controlador_Movimento_SAT.Retorno_SAT.Codigo)
+                        Configuracao.Codigo_Ativacao = "12345678"
+                    End Sub, Linhas).Inserida("Movimento_Documentos_Fiscais")
+                Assert.Equal({"59", "000001", "35"}, {Emissao("Modelo"), Emissao("Numero"), CStr(Emissao("Chave_Acesso")).Substring(0, 2)})
+                Assert.Equal(44, CStr(Emissao("Chave_Acesso")).Length)
+                Assert.Contains("<vCFe>10.00</vCFe>", CStr(Emissao("XML_Autorizacao")))
+                Linhas("Movimento_Documentos_Fiscais") = {New Movimento_Documentos_Fiscais With {.Ordem = CInt(Emissao("Ordem")), .Ordem_Movimento = Venda.Linha.Ordem, .Modelo = "59",
+                                                                                               .Chave_Acesso = CStr(Emissao("Chave_Acesso"))}}
+                Dim Cancelamento = Consultas_Traduzidas_Testes.Servidor(
+                    Sub()
+                        S9_Ambiente.Ambiente.Filial_Atual.Instancia = New Filiais With {.Ordem = 3, .UF = "SP", .CNPJ = "12345678000195"}
+                        Venda.Controlador_Movimento_SAT.Cancelar()
+                    End Sub, Linhas).Atualizada("Movimento_Documentos_Fiscais")
+                Assert.Contains(True, Cancelamento.Values)
+                Assert.Contains(Cancelamento.Values.OfType(Of String)(), Function(XML) XML.StartsWith("<CFeCanc>"))
+            End Sub)
+    End Sub
+
     <Fact>
     Public Sub Troca_Do_Codigo_De_Ativacao_Confere_Os_Codigos()
         Dim Troca As New Classe_SAT_Trocar_Codigo_Ativacao With {.Codigo_Ativacao = "12345678"}

@@ -94,6 +94,37 @@ Public Class Venda_Documentos_Impressoes_Testes
         Assert.Equal({"7", "7"}, Servidor.Valores.Where(Function(V) V.ContainsKey("Modelo") AndAlso "2D".Equals(V("Modelo"))).Select(Function(V) V("Numero")))
     End Sub
 
+    ''' <summary>
+    ''' The program's fiscal printer on the coupon screen's controller: two sales of P1 paid with 10,00 in cash are closed with
+    ''' consecutive COOs, written on their coupon rows, the second is cancelled and its row marked so, and the X reading and
+    ''' the MFD mirror of today hold them; the printer met again (the program started again) goes on from its last COO.
+    ''' </summary>
+    <Fact>
+    Public Sub Impressora_Fiscal_Numera_Cancela_E_Guarda_Os_Cupons()
+        NFe_Testes.Na_Pasta_Do_Programa(
+            Sub(Pasta)
+                Dim Espelho = IO.Path.Combine(Pasta, "MFD.txt")
+                Dim Servidor = Na_Tela_De_Cupom(New Impressora_Fiscal,
+                    Sub(Venda, Linhas)
+                        For Each Vez In {1, 2}
+                            If Vez = 2 Then Venda.Nova_Linha()
+                            NFe_Testes.Digitar(Venda, 0, Linhas, Preco_Unitario:=10D)
+                            Venda.Controlador_Formas_Recebimento_Pagamento.Linha.Dinheiro_Valor = 10D
+                            Assert.True(S9_Telas.Modulo_Movimento_Saida.Fechar_Cupom_Fiscal(Nothing, Venda))
+                            Venda.Gravar()
+                        Next
+                        Assert.True(Venda.Cancela_Cupom_Fiscal())
+                        Classe_Fiscal_Menu_Fiscal.Leitura_X()
+                        Call New Classe_Fiscal_Espelho_MFD With {.Data_Inicial = Date.Today, .Data_Final = Date.Today, .Caminho_Arquivo = Espelho}.Gerar()
+                    End Sub)
+                Assert.Equal({"1", "2"}, Servidor.Valores.Where(Function(V) V.ContainsKey("Modelo") AndAlso "2D".Equals(V("Modelo"))).Select(Function(V) V("Numero")))
+                Assert.Contains(True, Servidor.Atualizada("Movimento_Documentos_Fiscais").Values)
+                Dim Texto = IO.File.ReadAllText(Espelho)
+                Assert.True({"COO 000001", "COO 000002", "CUPOM FISCAL CANCELADO", "COO 000003", "LEITURA X"}.All(Function(T) Texto.Contains(T)), Texto)
+                Assert.Equal(3, New Impressora_Fiscal().COO)
+            End Sub)
+    End Sub
+
     ''' <summary>A written sale whose coupon (model 2D) was cancelled has no coupon to stop its NF-e; one whose coupon stands has.</summary>
     <Fact>
     Public Sub Cupom_Cancelado_Nao_Impede_A_NFe_Da_Venda()
@@ -110,7 +141,7 @@ Public Class Venda_Documentos_Impressoes_Testes
     ''' Runs a sale of operation 001 on the coupon screen's controller (the branch in SP, the printer given installed and the
     ''' fiscal parameters set) with the rows the server holds for a sale (NFe_Testes.Cadastros_Venda); gives the server.
     ''' </summary>
-    Private Shared Function Na_Tela_De_Cupom(Impressora As Impressora_Gravando, Acao As Action(Of Classe_Movimento_Saida_Tela_Saida_Fiscal, Dictionary(Of String, IEnumerable))) As Sem_Servidor
+    Private Shared Function Na_Tela_De_Cupom(Impressora As IImpressorasFiscais, Acao As Action(Of Classe_Movimento_Saida_Tela_Saida_Fiscal, Dictionary(Of String, IEnumerable))) As Sem_Servidor
         Dim Geral = S9_Ambiente.Ambiente.Fiscal.Geral.Instancia
         Impressora_Fiscal.Instancia = Impressora
         S9_Ambiente.Ambiente.Fiscal.Geral.Instancia = New S9_Ambiente.Ambiente.Fiscal.Geral With {.Ordem_Parametros_Fiscal = 1}
