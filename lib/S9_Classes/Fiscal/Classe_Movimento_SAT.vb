@@ -284,7 +284,7 @@ Public Class Classe_Movimento_SAT
         Dim XML = System.Xml.Linq.XDocument.Parse(Documentos.Linha.XML_Autorizacao)
         Dim Valor = Function(Nome As String) If(XML.Descendants().FirstOrDefault(Function(E) E.Name.LocalName = Nome)?.Value, "")
         Dim Texto As New Text.StringBuilder
-        Texto.AppendLine(Valor("xNome")).AppendLine("CNPJ " & Valor("CNPJ") & "   IE " & Valor("IE"))
+        Texto.AppendLine(Valor("xNome")).AppendLine("CNPJ " & XML.Descendants("emit").Elements("CNPJ").FirstOrDefault()?.Value & "   IE " & Valor("IE"))
         Texto.AppendLine("Extrato nº " & Valor("nCFe") & " do CF-e-SAT").AppendLine("Chave: " & Documentos.Linha.Chave_Acesso).AppendLine()
         For Each Produto In XML.Descendants().Where(Function(E) E.Name.LocalName = "prod")
             Dim Campo = Function(Nome As String) If(Produto.Elements().FirstOrDefault(Function(E) E.Name.LocalName = Nome)?.Value, "")
