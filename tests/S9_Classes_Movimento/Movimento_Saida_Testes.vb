@@ -125,6 +125,24 @@ Public Class Movimento_Saida_Testes
         Assert.Equal(S9_Ambiente.Enumerador.Tipos_Operacao.Saida, Venda.Tipo_Operacao)
     End Sub
 
+    ''' <summary>
+    ''' Entradas, Saídas and the checkout read their movement's operation when they are built (item header, start panel),
+    ''' before one is chosen: it is an empty row, which answers as no operation (the note takes the screen's model 55).
+    ''' </summary>
+    <Fact>
+    Public Sub Operacao_Nao_Escolhida_E_Linha_Vazia()
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                For Each Movimento As Classe_Movimento In {New Classe_Movimento_Entrada_Tela_Entrada, New Classe_Movimento_Saida_Tela_Saida_Especial(False, S9_Ambiente.Enumerador.Movimento.Telas.Telas_Movimento.Movimento_Saida)}
+                    Movimento.Nova_Linha()
+                    Assert.Equal({0D, 0D}, {Movimento.Controlador_Operacoes.Linha.Ordem, Movimento.Controlador_Operacoes.Linha.Movimenta_Comissao})
+                    Movimento.Configuracoes_Movimento.MODELO_NOTA_PADRAO = "55"
+                    Movimento.Atualiza_Modelo_Nota()
+                    Assert.Equal("55", Movimento.Linha.Modelo_Nota)
+                Next
+            End Sub)
+    End Sub
+
     ''' <summary>The screens name one kind in several ways: a check written with one name holds for an operation registered under another.</summary>
     <Fact>
     Public Sub Tipo_Da_Operacao_Vale_Por_Todos_Os_Seus_Nomes()

@@ -27,7 +27,7 @@ Public Class Troca_Simplificada_Movimento_Testes
         Dim Entrada = Function(Ordem As Integer, Confirmado As Boolean, Movimenta_Estoque As Decimal)
                           Dim Nova As New Classe_Entrada_Tela_Troca_Simplificada With {.Confirmado = Confirmado}
                           Nova.Linha = New S9_Classe_Dados.Movimento With {.Ordem = Ordem, .Entrada_Saida = "E"}
-                          Nova.Controlador_Operacoes.Linha = New S9_Classe_Dados.Operacoes With {.Movimenta_Estoque = Movimenta_Estoque}
+                          Nova.Controlador_Operacoes.Linha = New S9_Classe_Dados.Operacoes With {.Ordem = 1, .Movimenta_Estoque = Movimenta_Estoque}
                           Nova.Controlador_Itens.Lista_Adiciona_Linha(Item(2D, 10D, 0D))
                           Return Nova
                       End Function

@@ -73,10 +73,17 @@ Public MustInherit Class Classe_Movimento
 
     Protected MustOverride Function Itens() As Classe_Movimento_Item
 
-    ''' <summary>The operation of the movement (the operation row; its kind is Linha.Tipo_Operacao).</summary>
+    ''' <summary>
+    ''' The operation of the movement (the operation row; its kind is Linha.Tipo_Operacao): an empty row (Ordem 0) until one
+    ''' is chosen, as the customer and sellers are, which the screens and their start panels read when they are built.
+    ''' </summary>
     Public Property Controlador_Operacoes As Classe_Operacoes_Movimento
         Get
-            If _Controlador_Operacoes Is Nothing Then _Controlador_Operacoes = Criar_Controlador_Operacoes()
+            If _Controlador_Operacoes Is Nothing Then
+                Dim Controlador = Criar_Controlador_Operacoes()
+                Controlador.Linha = New Operacoes
+                _Controlador_Operacoes = Controlador
+            End If
             Return _Controlador_Operacoes
         End Get
         Set(value As Classe_Operacoes_Movimento)
@@ -347,7 +354,7 @@ Public MustInherit Class Classe_Movimento
     ''' </summary>
     Public Sub Atualiza_Modelo_Nota()
         If Linha Is Nothing OrElse Not String.IsNullOrEmpty(Linha.Modelo_Nota) Then Exit Sub
-        If Controlador_Operacoes.Linha IsNot Nothing AndAlso Not Controlador_Operacoes.Linha.Permite_Nota Then Exit Sub
+        If Controlador_Operacoes.Linha IsNot Nothing AndAlso Controlador_Operacoes.Linha.Ordem <> 0 AndAlso Not Controlador_Operacoes.Linha.Permite_Nota Then Exit Sub
         Linha.Modelo_Nota = Configuracoes_Movimento.MODELO_NOTA_PADRAO
     End Sub
 
@@ -996,7 +1003,7 @@ Public MustInherit Class Classe_Movimento
     Protected Sub Configura_CFOP_Item(Item As Movimento_Item)
         Dim Operacao = Controlador_Operacoes.Linha
         With Item.Linha_Banco_Dados
-            If Operacao Is Nothing OrElse .Ordem_Prod_Serv.GetValueOrDefault() = 0 OrElse .Ordem_CFOP_Prod_NF <> 0 OrElse .Ordem_CFOP_Serv_NF <> 0 OrElse
+            If Operacao Is Nothing OrElse Operacao.Ordem = 0 OrElse .Ordem_Prod_Serv.GetValueOrDefault() = 0 OrElse .Ordem_CFOP_Prod_NF <> 0 OrElse .Ordem_CFOP_Serv_NF <> 0 OrElse
                Not String.IsNullOrEmpty(.Codigo_CFOP_Prod_NF) OrElse Not String.IsNullOrEmpty(.CFOP_NF) Then Exit Sub
             Ler_Cli_For_Do_Movimento()
             Dim Estado = If(Linha Is Nothing OrElse Linha.Ordem_Cli_For = 0, "", If(Controlador_Cli_For.Linha?.Estado, ""))
@@ -1029,7 +1036,7 @@ Public MustInherit Class Classe_Movimento
     ''' </summary>
     Public Sub Valida_Modelo_Nota()
         If Linha Is Nothing OrElse String.IsNullOrEmpty(Linha.Modelo_Nota) Then Exit Sub
-        If Controlador_Operacoes.Linha IsNot Nothing AndAlso Not Controlador_Operacoes.Linha.Permite_Nota Then
+        If Controlador_Operacoes.Linha IsNot Nothing AndAlso Controlador_Operacoes.Linha.Ordem <> 0 AndAlso Not Controlador_Operacoes.Linha.Permite_Nota Then
             Throw New Campo_Incorreto("Modelo_Nota", "A operação do movimento não emite nota; o modelo da nota não pode ser informado.")
         End If
         If Not Configuracoes_Movimento.ALTERAR_MODELO_NOTA_PADRAO AndAlso Not String.IsNullOrEmpty(Configuracoes_Movimento.MODELO_NOTA_PADRAO) AndAlso
@@ -1317,7 +1324,7 @@ Public MustInherit Class Classe_Movimento
     ''' movement has no operation yet.
     ''' </summary>
     Private Function Movimentos_Da_Operacao(Ordens As List(Of Integer)) As List(Of Integer)
-        If Controlador_Operacoes.Linha Is Nothing Then Return Nothing
+        If Controlador_Operacoes.Linha Is Nothing OrElse Controlador_Operacoes.Linha.Ordem = 0 Then Return Nothing
         Dim Operacao = Controlador_Operacoes.Linha.Ordem
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
             Return Contexto.Set(Of View_Movimento_Pesquisa)().Where(Function(V) Ordens.Contains(V.Ordem) AndAlso V.Ordem_Operacao = Operacao).Select(Function(V) V.Ordem).ToList()
@@ -1367,7 +1374,7 @@ Public MustInherit Class Classe_Movimento
     ''' </summary>
     Public Function Efetiva_Estoque(Desefetiva As Boolean, Necessita_Efetivacao As Boolean) As Task(Of Boolean)
         If Linha Is Nothing Then Return Task.FromResult(False)
-        If Necessita_Efetivacao AndAlso Controlador_Operacoes.Linha IsNot Nothing AndAlso Controlador_Operacoes.Linha.Movimenta_Estoque = 0 Then Return Task.FromResult(True)
+        If Necessita_Efetivacao AndAlso Controlador_Operacoes.Linha IsNot Nothing AndAlso Controlador_Operacoes.Linha.Ordem <> 0 AndAlso Controlador_Operacoes.Linha.Movimenta_Estoque = 0 Then Return Task.FromResult(True)
         Return Task.FromResult(Gravar_Estoque_Efetivado(Not Desefetiva) Is Nothing)
     End Function
 

@@ -149,7 +149,7 @@ Public Class Classe_Movimento_Saida_Tela_Saida
             Entrada.Linha.Ordem_Movimento_Troca = Venda.Ordem
         Next
         For Each Entrada In Gravar.Where(Function(C) Venda.Efetivado_Estoque.GetValueOrDefault() AndAlso Not C.Linha.Efetivado_Estoque.GetValueOrDefault() AndAlso
-                                             (C.Controlador_Operacoes.Linha Is Nothing OrElse C.Controlador_Operacoes.Linha.Movimenta_Estoque <> 0))
+                                             (C.Controlador_Operacoes.Linha Is Nothing OrElse C.Controlador_Operacoes.Linha.Ordem = 0 OrElse C.Controlador_Operacoes.Linha.Movimenta_Estoque <> 0))
             Marcar_Estoque_Efetivado(Entrada.Linha, Entrada.Controlador_Itens.Lista_Produtos_Sem_Excluidos, True)
         Next
         Return Gravar
