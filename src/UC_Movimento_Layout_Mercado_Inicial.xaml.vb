@@ -1146,8 +1146,9 @@ Partial Public Class UC_Movimento_Layout_Mercado_Inicial
             End If
 
             ' A code equal to the loaded operation row's code leaves everything as is, apart from
-            ' showing "0" as empty. Any other code forces a lookup.
-            If Me.Controlador_Movimento.Controlador_Operacoes.Linha.Codigo <> Codigo Then
+            ' showing "0" as empty. Any other code, or the same one not yet taken by this panel (the
+            ' next sale's), forces a lookup.
+            If Me.Controlador_Movimento.Controlador_Operacoes.Linha.Codigo <> Codigo OrElse Me._Ordem_Operacao <> Me.Controlador_Movimento.Controlador_Operacoes.Linha.Ordem Then
                 Me._Ordem_Operacao = 0
 
             Else
@@ -1173,9 +1174,9 @@ Partial Public Class UC_Movimento_Layout_Mercado_Inicial
     Protected Sub Seta_Operacao(ByVal Ordem As Integer, Optional ByVal Codigo As Integer = 0)
         ' Any earlier error on the operation field is cleared before the new value is validated.
         Me.Busca_Operacao_Layout_Mercado.Mensagem_Erro = ""
-        ' Reloading is skipped when the same nonzero order is already loaded. Order 0 always
-        ' passes, so clearing or looking up by code still works.
-        If Ordem = 0 OrElse Ordem <> Me.Controlador_Movimento.Controlador_Operacoes.Linha.Ordem Then
+        ' Reloading is skipped when the same nonzero order is already loaded and shown. Order 0
+        ' always passes, so clearing or looking up by code still works.
+        If Ordem = 0 OrElse Ordem <> Me.Controlador_Movimento.Controlador_Operacoes.Linha.Ordem OrElse Ordem <> Me._Ordem_Operacao Then
             Dim lista_operacoes_modelo As New List(Of String)
             ' Fiscal screens and Pedido_Saida restrict which operation types the lookup may
             ' return. An empty list means no restriction.
