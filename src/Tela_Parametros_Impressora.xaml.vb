@@ -37,7 +37,7 @@ Public Class Tela_Parametros_Impressora
         'Necessario para inicializar os componentes.
         InitializeComponent()
 
-        Me.Controlador.Acha1(Ambiente.Fiscal.Geral.Instancia.Ordem_Parametros_Fiscal)
+        If Not Me.Controlador.Acha1(Ambiente.Fiscal.Geral.Instancia.Ordem_Parametros_Fiscal) Then Me.Controlador.Nova_Linha()
         DataContext = Me
 
         'Defino a tela pai

@@ -52,4 +52,24 @@ Public Class Fiscal_ECF_Testes
         Assert.Equal("Caixa", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Controlador.Gravar_Linha()).Nome_Campo)
     End Sub
 
+    ''' <summary>With none written, the screen opens on new parameters of the branch; written, they are the installation's.</summary>
+    <Fact>
+    Public Sub Parametros_Da_Impressora_Fiscal_Sem_Nenhum_Gravado()
+        Dim Geral = S9_Ambiente.Ambiente.Fiscal.Geral.Instancia
+        S9_Ambiente.Ambiente.Fiscal.Geral.Instancia = New S9_Ambiente.Ambiente.Fiscal.Geral
+        Try
+            Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+                Sub()
+                    Dim Controlador As New Classe_Fiscal_Parametros_Fiscal
+                    If Not Controlador.Acha1(S9_Ambiente.Ambiente.Fiscal.Geral.Instancia.Ordem_Parametros_Fiscal) Then Controlador.Nova_Linha()
+                    Controlador.Linha.Caixa_ECF = 7
+                    Controlador.Gravar_Linha()
+                End Sub)
+            Assert.Equal(3, Servidor.Inserida("Parametros_Fiscal")("Ordem_Filial"))
+            Assert.Equal(Servidor.Inserida("Parametros_Fiscal")("Ordem"), S9_Ambiente.Ambiente.Fiscal.Geral.Instancia.Ordem_Parametros_Fiscal)
+        Finally
+            S9_Ambiente.Ambiente.Fiscal.Geral.Instancia = Geral
+        End Try
+    End Sub
+
 End Class
