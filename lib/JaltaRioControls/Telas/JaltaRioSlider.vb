@@ -2,6 +2,7 @@
 ''' The tabs of a screen (JaltaRioSliderItem), each holding a page (its UserControl). The selected page is shown in
 ''' the slider itself or, when Host is set, in that container. Pages given by type are created when first shown.
 ''' </summary>
+<Markup.ContentProperty("Abas")>
 Public Class JaltaRioSlider
     Inherits TabControl
 
@@ -16,6 +17,24 @@ Public Class JaltaRioSlider
     Protected Overrides Function IsItemItsOwnContainerOverride(item As Object) As Boolean
         Return TypeOf item Is TabItem
     End Function
+
+    ''' <summary>
+    ''' What the XAML writes inside the slider: its tabs, and the pages placed straight in it, each put at once in a tab of
+    ''' its own (the container WPF would make only when the slider is laid out), so that it is found before as after.
+    ''' </summary>
+    Public ReadOnly Property Abas As IList = New Lista_Abas(Me)
+
+    Private Class Lista_Abas
+        Inherits ObjectModel.Collection(Of Object)
+        Private ReadOnly Slider As JaltaRioSlider
+        Public Sub New(Slider As JaltaRioSlider)
+            Me.Slider = Slider
+        End Sub
+        Protected Overrides Sub InsertItem(index As Integer, item As Object)
+            MyBase.InsertItem(index, item)
+            Slider.Items.Add(If(TypeOf item Is TabItem, item, New JaltaRioSliderItem With {.UserControl = item}))
+        End Sub
+    End Class
 
     ''' <summary>The tabs of the slider.</summary>
     Private ReadOnly Iterator Property Itens As IEnumerable(Of JaltaRioSliderItem)
