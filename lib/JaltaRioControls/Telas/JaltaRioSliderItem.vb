@@ -1,5 +1,5 @@
 ''' <summary>
-''' A tab of a JaltaRioSlider. Its page is UserControl (or the element written inside it, or, given by type in UserControl_Type, created the first time
+''' A tab of a JaltaRioSlider. Its page is UserControl (or View, or the element written inside it, or, given by type in UserControl_Type, created the first time
 ''' it is shown); its caption is Header, also settable as Titulo, Title, Caption, Text, TituloCabecalho, Cabecalho or DisplayName.
 ''' </summary>
 Public Class JaltaRioSliderItem
@@ -64,6 +64,8 @@ Public Class JaltaRioSliderItem
         MyBase.OnPropertyChanged(e)
         If e.Property Is ConteudoProperty AndAlso UserControl Is Nothing Then
             Content = e.NewValue
+        ElseIf e.Property Is ViewProperty Then
+            UserControl = e.NewValue
         ElseIf e.Property Is Tab_WidthProperty Then
             Width = Tab_Width
         ElseIf e.Property Is SelecionadaProperty Then
