@@ -623,4 +623,30 @@ Public Class Movimento_Saida_Testes
         Assert.Empty(Classe_Movimento_Entrega.Montar_Linhas_Frete(Fretes, {}, "MG", "Belo Horizonte", Entrega.Quantidade_Itens, Entrega.Peso))
     End Sub
 
+    ''' <summary>
+    ''' A sale of P1 whose sellers and commissioned are changed before P2 is entered (TROCAR Vendedor 1 to 3, Vendedor 2 to 2,
+    ''' the commissioned to 5): P1 and P2 are written with sellers 3 and 2, as the screen warns, and P2, the item then being
+    ''' entered, with the commissioned 5.
+    ''' </summary>
+    <Fact>
+    Public Sub Vendedores_Trocados_Vao_A_Todos_Os_Itens_E_O_Comissionado_Ao_Seguinte()
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {{"Cli_For", {New Cli_For With {.Ordem = 5}}}}
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Venda As New Classe_Movimento_Saida_Tela_Saida(True)
+                Venda.Nova_Linha()
+                Venda.Controlador_Itens.Linha = New Movimento_Item_Saida With {.Quantidade = 1D}
+                Venda.Adiciona_Prod_Serv(True)
+                Venda.Controlador_Itens.Nova_Linha()
+                Linhas("Funcionarios") = {New Funcionarios With {.Ordem = 3}}
+                Venda.Troca_Vendedor1(3)
+                Linhas("Funcionarios") = {New Funcionarios With {.Ordem = 2}}
+                Venda.Troca_Vendedor2(2)
+                Venda.Troca_Comissionado(5)
+                Venda.Controlador_Itens.Linha.Quantidade = 1D
+                Venda.Adiciona_Prod_Serv(True)
+                Assert.Equal({3, 2, 0, 3, 2, 5}, Venda.Controlador_Itens.Lista.SelectMany(Function(I) {I.Linha_Banco_Dados.Ordem_Vendedor, I.Linha_Banco_Dados.Ordem_Vendedor2, I.Linha_Banco_Dados.Ordem_Comissionado}))
+            End Sub, Linhas)
+    End Sub
+
 End Class

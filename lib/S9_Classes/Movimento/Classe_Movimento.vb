@@ -135,23 +135,32 @@ Public MustInherit Class Classe_Movimento
         If Not Controlador_Operador.Acha1(Ordem) Then Throw New Campo_Incorreto("Operador", "Funcionário não encontrado.")
     End Sub
 
-    ''' <summary>Makes the employee of key Ordem the movement's first seller (the items entered next take him).</summary>
+    ''' <summary>Makes the employee of key Ordem the movement's first seller: every item, those entered, the one being entered and the next, takes him.</summary>
     Public Sub Troca_Vendedor1(Ordem As Integer)
         If Not Controlador_Vendedor_1.Acha1(Ordem) Then Throw New Campo_Incorreto("Vendedor 1", "Funcionário não encontrado.")
         Linha.Ordem_Vendedor1 = Ordem
+        For Each Item In Controlador_Itens.Lista_Sem_Excluidos
+            Item.Linha_Banco_Dados.Ordem_Vendedor = Ordem : Item.Linha_Banco_Dados.Codigo_Vendedor = Controlador_Vendedor_1.Linha.Codigo : Item.Linha_Banco_Dados.Nome_Vendedor = Controlador_Vendedor_1.Linha.Nome
+        Next
+        Padroes_Proximo_Item()
         Movimento_Alterado = True
     End Sub
 
-    ''' <summary>Makes the employee of key Ordem the movement's second seller.</summary>
+    ''' <summary>Makes the employee of key Ordem the movement's second seller: every item takes him, as with Troca_Vendedor1.</summary>
     Public Sub Troca_Vendedor2(Ordem As Integer)
         If Not Controlador_Vendedor_2.Acha1(Ordem) Then Throw New Campo_Incorreto("Vendedor 2", "Funcionário não encontrado.")
         Linha.Ordem_Vendedor2 = Ordem
+        For Each Item In Controlador_Itens.Lista_Sem_Excluidos
+            Item.Linha_Banco_Dados.Ordem_Vendedor2 = Ordem : Item.Linha_Banco_Dados.Codigo_Vendedor2 = Controlador_Vendedor_2.Linha.Codigo : Item.Linha_Banco_Dados.Nome_Vendedor2 = Controlador_Vendedor_2.Linha.Nome
+        Next
+        Padroes_Proximo_Item()
         Movimento_Alterado = True
     End Sub
 
-    ''' <summary>Makes the customer/supplier of key Ordem the movement's commissioned person (the items entered next take him).</summary>
+    ''' <summary>Makes the customer/supplier of key Ordem the movement's commissioned person (the item being entered and the next take him).</summary>
     Public Sub Troca_Comissionado(Ordem As Integer)
         If Not Controlador_Comissionado.Acha1_Movimento_Ordem(Ordem) Then Throw New Campo_Incorreto("Comissionado", "Comissionado não encontrado.")
+        Padroes_Proximo_Item()
         Movimento_Alterado = True
     End Sub
 
@@ -719,6 +728,11 @@ Public MustInherit Class Classe_Movimento
     ''' <summary>The movement's next item starts as on a new movement, from its price table, sellers and commissioned (Prepara_Tela).</summary>
     Protected Sub Iniciar_Proximo_Item()
         Controlador_Itens.Nova_Linha()
+        Padroes_Proximo_Item()
+    End Sub
+
+    ''' <summary>The item being entered (one of the list keeps its own) and the next take the movement's price table, sellers and commissioned.</summary>
+    Private Sub Padroes_Proximo_Item()
         Controlador_Itens.Inicializa_Padroes_Linha(Linha.Ordem_Tabela_Preco, Controlador_Vendedor_1.Linha.Ordem, Controlador_Vendedor_2.Linha.Ordem, Controlador_Comissionado.Linha.Ordem,
                                                    Controlador_Vendedor_1.Linha.Codigo, Controlador_Vendedor_1.Linha.Nome, Controlador_Vendedor_2.Linha.Codigo, Controlador_Vendedor_2.Linha.Nome,
                                                    Controlador_Comissionado.Linha.Codigo, Controlador_Comissionado.Linha.Nome)
