@@ -81,6 +81,7 @@ Partial Public MustInherit Class MovementScreenBase
 
         'O vendedor 2 será removido, não terá como desfazer
         Controlador_Movimento.Controlador_Vendedor_2.Nova_Linha()
+        Controlador_Movimento.Linha.Ordem_Vendedor2 = 0
         ' The item line held by Controlador_Itens also carries salesperson 2. Its detail,
         ' controller and stored order, code and name are reset so they match the cleared header.
         Controlador_Movimento.Controlador_Itens.Linha.Detalhe_Vendedor2.Inicializar()
