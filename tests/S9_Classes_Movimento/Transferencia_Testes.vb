@@ -87,4 +87,19 @@ Public Class Transferencia_Testes
             End Sub, New Dictionary(Of String, IEnumerable) From {{"Filiais", {New S9_Classe_Dados.Filiais With {.Ordem = 2, .Codigo = "002", .Nome = "Filial Dois"}}}})
     End Sub
 
+    ''' <summary>A new transfer to branch 2, started (Iniciar writes it), takes its first product as the item header adds it.</summary>
+    <Fact>
+    Public Sub Transferencia_Iniciada_Recebe_O_Primeiro_Produto()
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Transferencia As New Classe_Saida_Tela_Transferencia(False)
+                Transferencia.Nova_Linha()
+                Transferencia.Controlador_Saida_Transferencia.Linha.Ordem_Filial_Para = 2
+                Transferencia.Iniciar_Transferencia()
+                Transferencia.Controlador_Itens.Linha.Quantidade = 2D
+                Transferencia.Adiciona_Prod_Serv(True)
+                Assert.Single(Transferencia.Controlador_Itens.Lista_Sem_Excluidos)
+            End Sub)
+    End Sub
+
 End Class

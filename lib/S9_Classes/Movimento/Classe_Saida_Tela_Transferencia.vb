@@ -176,12 +176,13 @@ Public Class Classe_Saida_Tela_Transferencia
         Return Task.FromResult(True)
     End Function
 
-    ''' <summary>Writes the movement and its pending transfer, so that items can be entered.</summary>
+    ''' <summary>Writes the movement and its pending transfer, and starts its first item, so that items can be entered.</summary>
     Public Sub Iniciar_Transferencia()
         Validar_Destino(Linha.Ordem_Filial, _Controlador_Saida_Transferencia.Linha.Ordem_Filial_Para)
         Gravar()
         _Controlador_Saida_Transferencia.Linha.Ordem_Movimento = CInt(Linha.Ordem)
         _Controlador_Saida_Transferencia.Gravar_Linha()
+        Iniciar_Proximo_Item()
     End Sub
 
     ''' <summary>Refuses a transfer to no branch or to the branch it leaves from.</summary>
