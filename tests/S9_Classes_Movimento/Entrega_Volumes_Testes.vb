@@ -21,4 +21,17 @@ Public Class Entrega_Volumes_Testes
         Assert.Throws(Of Campo_Incorreto)(Sub() Classe_Entrega_Lacres.Validar(New Movimento_Entrega_Volumes_Lacres With {.Numero_Lacre = " a10 "}, {Existente}))
     End Sub
 
+    ''' <summary>A new volume of 3, read again by its key (0) as the screen does when its seals' screen closes, stays to be written.</summary>
+    <Fact>
+    Public Sub Volume_Novo_Lido_De_Novo_Fica_Para_Gravar()
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Volumes As New Classe_Entrega_Volumes
+                Volumes.Nova_Linha()
+                Volumes.Linha.Quantidade = 3
+                Volumes.Acha1(Volumes.Linha.Ordem)
+                Assert.Equal(3, Volumes.Linha.Quantidade)
+            End Sub)
+    End Sub
+
 End Class

@@ -138,4 +138,24 @@ Public Class Movimento_Entrada_Importacao_XML_Testes
         Assert.Equal("Ana", Campos_Ligados_Testes.Ler(Importacao, Campos_Ligados_Testes.Caminho(Painel, "Vendedor1_Nome_Busca", "Text")))
     End Sub
 
+    ''' <summary>
+    ''' A new purchase of supplier 7 with an imported item, read again by its key (0) as the tax screen does on Voltar, stays as
+    ''' it was, and the product typed next is added beside the imported one.
+    ''' </summary>
+    <Fact>
+    Public Sub Compra_Nova_Lida_De_Novo_Pela_Tela_De_Impostos_Fica_Como_Estava()
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Compra As New Classe_Movimento_Entrada_Tela_Entrada
+                Compra.Nova_Linha()
+                Compra.Linha.Ordem_Cli_For = 7
+                Compra.Adiciona_Prod_Serv(New Movimento_Item_Entrada With {.Quantidade = 2D}).Wait()
+                Compra.Acha1(Compra.Linha.Ordem, False, False)
+                Assert.Equal(7, Compra.Linha.Ordem_Cli_For)
+                Compra.Controlador_Itens.Linha.Quantidade = 1D
+                Compra.Adiciona_Prod_Serv(True)
+                Assert.Equal(2, Compra.Controlador_Itens.Lista_Sem_Excluidos.Count)
+            End Sub)
+    End Sub
+
 End Class

@@ -50,6 +50,8 @@ Public Class Classe_Entrega_Volumes
 
     ''' <summary>Reads the volume with its seals.</summary>
     Public Overrides Function Acha1(Ordem As Long, Optional Incluir As String() = Nothing, Optional Novo_Contexto As Boolean = False) As Boolean
+        ' A new volume read again by its key, 0 (the screen does so when its seals' screen closes), stays as typed.
+        If Ordem = 0 AndAlso Linha_Nova Then Return False
         Dim Achou = MyBase.Acha1(Ordem, Incluir, Novo_Contexto)
         _Controlador_Lacres.Pesquisar(If(Achou, Linha.Ordem, 0))
         Return Achou

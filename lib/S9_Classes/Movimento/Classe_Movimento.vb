@@ -754,6 +754,8 @@ Public MustInherit Class Classe_Movimento
     ''' note the screen holds the movement's own (Inicializa_Nota_Consumidor).
     ''' </summary>
     Public Overrides Function Acha1(Ordem As Long, Optional Incluir As String() = Nothing, Optional Novo_Contexto As Boolean = False) As Boolean
+        ' A new movement read again by its key, 0 (the XML import's tax screen does so), stays as it is, with a next item.
+        If Ordem = 0 AndAlso Linha_Nova Then Iniciar_Proximo_Item() : Return False
         Dim Ordem_Lida = If(Linha Is Nothing, 0, Linha.Ordem)
         If Not MyBase.Acha1(Ordem, Incluir, Novo_Contexto) Then Return False
         _Controlador_DAV = Nothing
