@@ -517,6 +517,7 @@ Public Class CostCenterScreen
 
             ' Usar_Ordem=True looks the record up by Ordem, the key the side list holds, rather
             ' than by the user-visible code.
+            _Ultimo_Codigo = 0
             Call Editar(CType(Busca_Lateral.SelectedItem, Centro_Custo).Ordem, False, 0, True)
 
 

@@ -201,6 +201,7 @@ Public Class Tela_Cotacoes
         Funcoes.Limpa_Mensagens_Erro(Me)
 
         _Controlador_Cotacoes.Nova_Linha()
+        _Ultima_Moeda = 0
 
         Moeda.IsEnabled = True
         Data.IsEnabled = True
@@ -239,9 +240,9 @@ Public Class Tela_Cotacoes
         Buscar_Cotacao()
     End Sub
 
-    Private Sub Moeda_LostFocus(sender As Object, e As RoutedEventArgs) Handles Moeda.LostFocus
-        Static _Ultima_Moeda As Integer = 0
+    Private _Ultima_Moeda As Integer = 0
 
+    Private Sub Moeda_LostFocus(sender As Object, e As RoutedEventArgs) Handles Moeda.LostFocus
         ' Pushing the text first makes Valor_Salvar reflect what was typed before it is compared
         ' with the last code searched.
         Moeda.GetBindingExpression(TextBox.TextProperty).UpdateSource()
