@@ -22,7 +22,7 @@ Public Class Classe_Movimento_Prod_Serv_Fracionamento
     Private _Ordem_Produto As Integer
     Private _Codigo_Produto As String = ""
     Private _Nome_Produto As String = ""
-    Private _Qtd As Decimal
+    Private _Qtd As Decimal?
     Private _Produto_Fracionado_Selecionado As Produto_Fracionado
     Private _Controlador_Configuracoes As Classe_Movimento_Prod_Serv_Fracionamento_Configuracoes
 
@@ -64,12 +64,12 @@ Public Class Classe_Movimento_Prod_Serv_Fracionamento
         End Set
     End Property
 
-    ''' <summary>How many units of the product are fractioned.</summary>
-    Public Property Qtd As Decimal
+    ''' <summary>How many units of the product are fractioned (Nothing: the screen's box left empty).</summary>
+    Public Property Qtd As Decimal?
         Get
             Return _Qtd
         End Get
-        Set(value As Decimal)
+        Set(value As Decimal?)
             SetProperty(_Qtd, value)
         End Set
     End Property
@@ -129,12 +129,12 @@ Public Class Classe_Movimento_Prod_Serv_Fracionamento
     Public Function Fracionar() As Task(Of Boolean)
         If Ordem_Produto = 0 Then Throw New Campo_Obrigatorio_Branco("Produto")
         If Produto_Fracionado_Selecionado Is Nothing Then Throw New Campo_Obrigatorio_Branco("Produto Fracionado")
-        If Qtd <= 0 Then Throw New Campo_Obrigatorio_Branco("Quantidade")
+        If Qtd.GetValueOrDefault() <= 0 Then Throw New Campo_Obrigatorio_Branco("Quantidade")
         If Produto_Fracionado_Selecionado.Quantidade <= 0 Then Throw New Campo_Incorreto("Produto Fracionado", "O fracionamento do produto " & Produto_Fracionado_Selecionado.Codigo & " não informa a quantidade.")
         Dim Filial = Ambiente.Filial_Atual.Instancia
         If Filial.Ordem_Cli_For = 0 Then Throw New Exception("Esta filial não está habilitada a efetuar fracionamento de produtos. Crie um cliente para esta filial.")
 
-        Dim Origem = Ordem_Produto, Destino = Produto_Fracionado_Selecionado, Quantidade = Qtd
+        Dim Origem = Ordem_Produto, Destino = Produto_Fracionado_Selecionado, Quantidade = Qtd.Value
         Dim Operacao_Saida = Controlador_Configuracoes.OPERACAO_SAIDA_PADRAO, Operacao_Entrada = Controlador_Configuracoes.OPERACAO_ENTRADA_PADRAO
         Task.Run(Sub()
                      Try
