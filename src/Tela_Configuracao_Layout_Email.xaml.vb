@@ -104,6 +104,10 @@ Public Class Tela_Configuracao_Layout_Email
     Public Sub Editar_Layout(Tipo As Enumerador.Tipo_Tela_Email, Optional Ordem_Layout As Integer = 0)
         Editar(Tipo)
         Controlador.Setar_Linha(Ordem_Layout)
+        ' The kind box shows the layout's kind and the list its layouts, where Loaded chooses this one.
+        Combo_Tela.SelectedValue = Controlador.Linha.Codigo_Configuracao
+        Carrega_Configuracoes_Tela()
+        _Auto_Seleciona_Layout = Ordem_Layout
         Setar_Foco(Ordem_Layout)
 
     End Sub

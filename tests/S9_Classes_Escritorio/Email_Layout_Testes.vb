@@ -37,4 +37,40 @@ Public Class Email_Layout_Testes
         Assert.Contains("Seu orçamento", Servidor.Atualizada("Configuracoes_Email_Layout").Values)
     End Sub
 
+    ''' <summary>
+    ''' An e-mail step's '+' opens the layouts screen on its kind (Editar_Layout(Financeiro, 0): the kind, then no layout), with
+    ''' layout 4 of the kind Vendas on the server: a new layout of the kind Financeiro (code 4) is written, not layout 4.
+    ''' </summary>
+    <Fact>
+    Public Sub Passo_De_Email_Abre_Um_Layout_Novo_Do_Seu_Tipo()
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Layouts As New Classe_Configuracoes_Email_Layout
+                Layouts.Setar_Linha(Enumerador.Tipo_Tela_Email.Financeiro, False, True, Nothing)
+                Layouts.Setar_Linha(0)
+                Assert.Equal({"0", "4"}, {CStr(Layouts.Linha.Ordem), Layouts.Linha.Codigo_Configuracao})
+                Layouts.Linha.Nome_Configuracao = "Cobrança"
+                Layouts.Gravar_Linha(True)
+            End Sub, New Dictionary(Of String, IEnumerable) From {
+                {"Configuracoes_Email_Layout", {New Configuracoes_Email_Layout With {.Ordem = 4, .Codigo_Configuracao = "12", .Nome_Configuracao = "Venda", .Assunto = "Sua compra"}}}})
+        Assert.Equal("4", Servidor.Inserida("Configuracoes_Email_Layout")("Codigo_Configuracao"))
+    End Sub
+
+    ''' <summary>
+    ''' The layouts screen from the menu: its new layout, before any is chosen, takes the kind chosen in 'Tela' (Financeiro),
+    ''' and its name typed on the '...' panel writes it of that kind.
+    ''' </summary>
+    <Fact>
+    Public Sub Tela_De_Layouts_Comeca_Num_Layout_Novo_Do_Tipo_Escolhido()
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Layouts As New Classe_Configuracoes_Email_Layout
+                Assert.Equal(0, Layouts.Linha.Ordem)
+                Layouts.Pesquisar(Enumerador.Tipo_Tela_Email.Financeiro)
+                Layouts.Linha.Nome_Configuracao = "Lembrete"
+                Layouts.Gravar_Linha(True)
+            End Sub)
+        Assert.Equal("4", Servidor.Inserida("Configuracoes_Email_Layout")("Codigo_Configuracao"))
+    End Sub
+
 End Class

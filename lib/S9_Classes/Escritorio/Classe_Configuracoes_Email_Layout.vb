@@ -14,8 +14,10 @@ Public Class Classe_Configuracoes_Email_Layout
 
     Private _Codigo_Pesquisa As String = ""
 
+    ''' <summary>Starts on a new layout (the layouts screen opens on it before a kind or layout is chosen).</summary>
     Public Sub New()
         MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+        Nova_Linha()
     End Sub
 
     ''' <summary>The code a kind of e-mail is kept under (the enumerator's code, as the screen's kinds list gives it).</summary>
@@ -50,9 +52,10 @@ Public Class Classe_Configuracoes_Email_Layout
     ''' <summary>The system fields marked on the layout being edited.</summary>
     Public ReadOnly Property Campos_Marcados As New List(Of String)
 
-    ''' <summary>The layouts of the kind of e-mail, by name.</summary>
+    ''' <summary>The layouts of the kind of e-mail, by name; a new layout not yet written is of the kind chosen.</summary>
     Public Overloads Sub Pesquisar(Tipo As Object)
         _Codigo_Pesquisa = Codigo_Tipo(Tipo)
+        If Linha_Nova Then Linha.Codigo_Configuracao = _Codigo_Pesquisa
         Pesquisar()
     End Sub
 
@@ -68,8 +71,15 @@ Public Class Classe_Configuracoes_Email_Layout
         Carrega_Campos_Do_Sistema(Tipo)
     End Sub
 
-    ''' <summary>Makes the layout of that Ordem the current one (a layout has no code of its own: the value is its Ordem).</summary>
+    ''' <summary>
+    ''' Makes the layout of that Ordem the current one (a layout has no code of its own: the value is its Ordem); a kind of
+    ''' e-mail (Enumerador.Tipo_Tela_Email, as a sending step's Editar_Layout gives it) starts a new layout of that kind.
+    ''' </summary>
     Public Sub Setar_Linha(Valor_Localizar As Object, Optional Usar_Ordem As Boolean = True, Optional Novo_Contexto As Boolean = False, Optional Incluir As String() = Nothing)
+        If TypeOf Valor_Localizar Is Enumerador.Tipo_Tela_Email Then
+            Nova_Linha(Valor_Localizar)
+            Exit Sub
+        End If
         Dim Ordem = CLng(Val(If(Valor_Localizar, 0)))
         If Ordem <> 0 AndAlso Acha1(Ordem, Incluir, Novo_Contexto) Then
             Carrega_Campos_Do_Sistema(Linha.Codigo_Configuracao)
