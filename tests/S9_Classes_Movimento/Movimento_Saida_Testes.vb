@@ -411,6 +411,31 @@ Public Class Movimento_Saida_Testes
     End Sub
 
     ''' <summary>
+    ''' The totals in other price tables of sale 101 (P1 at 10,00 in table 1) typed in the number box: the button asks the sale
+    ''' open for editing, and the panel (UC_Movimento_Ver_Preco_Outra_Tabela) reads the sale again, its installment limits by
+    ''' the sale's species and its total in table 2 (P1 at 8,00).
+    ''' </summary>
+    <Fact>
+    Public Sub Venda_Lida_Mostra_O_Total_Em_Outra_Tabela()
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Venda As New Classe_Movimento_Saida_Tela_Saida(True)
+                Venda.Nova_Linha()
+                Assert.True(Venda.Editar_Ordem("101", True, False, "101", True).Result)
+                Assert.Equal(JaltaRio_Classe_Dados.Situacao_Linha.Editando, Venda.Situacao_Linha)
+                Dim Painel As New Classe_Movimento_Saida_Tela_Saida(True)
+                Painel.Acha1(Venda.Linha.Ordem, True, False)
+                Assert.Equal(0, Painel.Retorna_Limite_Parcelas(Venda.Linha.Especie_ID.Value, New Guid(Painel._Seguranca.Identificador_WorkFlow)))
+                Painel.Linha.Ordem_Tabela_Preco = 2
+                Painel.Calcula_Campos_Totalizadores(Nothing)
+                Assert.Equal({10D, 8D}, {Venda.Linha.Preco_Final_Somado, Painel.Linha.Preco_Final_Somado})
+            End Sub, New Dictionary(Of String, IEnumerable) From {
+                {"Movimento", {New Movimento With {.Ordem = 1, .Sequencia = 101, .Entrada_Saida = "S", .Ordem_Tabela_Preco = 1, .Preco_Final_Somado = 10D}}},
+                {"View_Movimento_Prod_Serv", {New View_Movimento_Prod_Serv With {.Ordem = 11, .Ordem_Movimento = 1, .Numero_Linha = 1, .Quantidade = 1D, .Preco_Unitario = 10D, .Ordem_Prod_Serv = 5, .Codigo = "P1"}}},
+                {"Prod_Serv_Precos", {New Prod_Serv_Precos With {.Ordem = 3, .Ordem_Prod_Serv = 5, .Ordem_Tabela_Preco = 2, .Preco = 8D}}}})
+    End Sub
+
+    ''' <summary>
     ''' Two sales in a row on one screen, the second new or a saved one opened from the search (Reaberta): the second's
     ''' NF-e asks its own exit date, not the first's 21/12 15:45.
     ''' </summary>

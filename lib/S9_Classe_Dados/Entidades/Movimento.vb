@@ -327,7 +327,11 @@ Public Class Movimento
         End Set
     End Property
 
-    Private _Especie_ID As Guid?
+    Private _Especie_ID As Guid? = Guid.Empty
+    ''' <summary>
+    ''' The movement's payment species. No register of species exists, so a movement is of the empty one: the screens read it
+    ''' for the installment limits (Retorna_Limite_Parcelas), which the sale screen's settings give whatever the species.
+    ''' </summary>
     Public Property Especie_ID As Guid?
         Get
             Return _Especie_ID

@@ -1642,9 +1642,14 @@ Public MustInherit Class Classe_Movimento
         End Get
     End Property
 
+    ''' <summary>
+    ''' Keeps the copy of the movement read or written, which stays open for editing (Situacao_Linha Editando, which the sale
+    ''' screens ask before showing its totals in other price tables or currencies).
+    ''' </summary>
     Private Sub Guardar_Linha_Original()
         _Linha_Original = New Movimento
         JaltaRio_Funcoes.Objetos.Transfere_Dados(Linha, _Linha_Original, {"Detalhe_Descontos_Sobre_Itens"}, Nothing, True)
+        Situacao_Linha = Situacao_Linha.Editando
     End Sub
 #End Region
 
