@@ -127,7 +127,8 @@ Public Class Movimento_Saida_Testes
 
     ''' <summary>
     ''' Entradas, Saídas and the checkout read their movement's operation when they are built (item header, start panel),
-    ''' before one is chosen: it is an empty row, which answers as no operation (the note takes the screen's model 55).
+    ''' before one is chosen: it is an empty row, which answers as no operation (the note takes the screen's model 55, and the
+    ''' grade typing's tax class check of P1, a product with an entry class only, asks for the operation).
     ''' </summary>
     <Fact>
     Public Sub Operacao_Nao_Escolhida_E_Linha_Vazia()
@@ -139,8 +140,11 @@ Public Class Movimento_Saida_Testes
                     Movimento.Configuracoes_Movimento.MODELO_NOTA_PADRAO = "55"
                     Movimento.Atualiza_Modelo_Nota()
                     Assert.Equal("55", Movimento.Linha.Modelo_Nota)
+                    Dim Item = Movimento.Controlador_Itens.Instanciar_Linha()
+                    Assert.True(Item.Acha_Produto("P1"))
+                    Assert.Equal("Informe a operação para verificar a classe de imposto do produto.", Assert.ThrowsAny(Of Exception)(Function() Item.Verifica_Classe_Imposto("SP", Movimento.Controlador_Operacoes.Linha, False)).Message)
                 Next
-            End Sub)
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Prod_Serv", {New Prod_Serv With {.Ordem = 5, .Codigo = "P1", .Ordem_Classe_Imposto_Entrada = 7}}}})
     End Sub
 
     ''' <summary>The screens name one kind in several ways: a check written with one name holds for an operation registered under another.</summary>

@@ -469,7 +469,7 @@ Public Class Movimento_Item
     ''' CSOSN codes apply).
     ''' </summary>
     Public Function Verifica_Classe_Imposto(Estado As String, Operacao As Operacoes, Simples_Nacional As Boolean) As View_Classe_Imposto_Operacao
-        If Operacao Is Nothing Then Throw New Exception("Informe a operação para verificar a classe de imposto do produto.")
+        If Operacao Is Nothing OrElse Operacao.Ordem = 0 Then Throw New Exception("Informe a operação para verificar a classe de imposto do produto.")
         Dim Produto = Controlador_Prod_Serv.Linha
         If Produto Is Nothing Then Throw New Exception("Informe o produto para verificar a sua classe de imposto.")
         Dim Entrada = Operacao.Tipo_Operacao = Enumerador.Tipos_Operacao.Entrada
