@@ -119,6 +119,11 @@ Public Class Impressora_Fiscal
         Return CType(Documento.Attribute("Data"), Date)
     End Function
 
+    ''' <summary>The documents printed on the days from Inicio to Fim.</summary>
+    Private Function Do_Periodo(Inicio As Date, Fim As Date) As IEnumerable(Of XElement)
+        Return Documentos.Where(Function(D) Data(D).Date >= Inicio.Date AndAlso Data(D).Date <= Fim.Date)
+    End Function
+
     ''' <summary>Prints a document of the kind given with its lines, with the next COO and the computer's date and time.</summary>
     Private Function Imprimir(Tipo As String, Linhas As IEnumerable(Of String)) As XElement
         Dim Documento As New XElement("Documento", New XAttribute("COO", COO + 1), New XAttribute("Tipo", Tipo), New XAttribute("Data", Date.Now),
@@ -191,7 +196,7 @@ Public Class Impressora_Fiscal
 
     ''' <summary>The lines of the coupons of the days given: how many were closed and cancelled, and their totals.</summary>
     Private Function Totais(Inicio As Date, Fim As Date) As IEnumerable(Of String)
-        Dim Cupons = Documentos.Where(Function(D) D.@Tipo = "CF" AndAlso Data(D).Date >= Inicio.Date AndAlso Data(D).Date <= Fim.Date).ToList()
+        Dim Cupons = Do_Periodo(Inicio, Fim).Where(Function(D) D.@Tipo = "CF").ToList()
         Return {"Fechado", "Cancelado"}.Select(Function(Situacao)
                                                   Dim Deles = Cupons.Where(Function(D) D.@Situacao = Situacao).ToList()
                                                   Return "Cupons " & Situacao.ToLower() & "s: " & Deles.Count & ", R$ " & Deles.Sum(Function(D) Quantia(D, If(D.Attribute("Total") Is Nothing, "Subtotal", "Total"))).ToString("N2")
@@ -219,12 +224,12 @@ Public Class Impressora_Fiscal
     ''' <summary>Writes the documents of the dates, or of the COOs (none given: all of them), as printed.</summary>
     Public Sub Gerar_Arquivo_Memoria(Arquivo As Fiscal_Tipo_Leitura_MF, Por_Data As Boolean, Data_Inicial As Date?, Data_Final As Date?, Inicial As Integer, Final As Integer, Caminho As String) Implements IImpressorasFiscais.Gerar_Arquivo_Memoria
         Dim Numero = Function(D As XElement) CInt(D.@COO)
-        Escrever(Caminho, "Arquivo " & Arquivo.ToString(), Documentos.Where(Function(D) If(Por_Data, Data(D).Date >= Data_Inicial.Value.Date AndAlso Data(D).Date <= Data_Final.Value.Date,
-                                                                                      (Inicial = 0 AndAlso Final = 0) OrElse (Numero(D) >= Inicial AndAlso Numero(D) <= Final))))
+        Escrever(Caminho, "Arquivo " & Arquivo.ToString(), If(Por_Data, Do_Periodo(Data_Inicial.Value, Data_Final.Value),
+                                                              Documentos.Where(Function(D) (Inicial = 0 AndAlso Final = 0) OrElse (Numero(D) >= Inicial AndAlso Numero(D) <= Final))))
     End Sub
 
     Public Sub Gerar_Espelho_MFD(Data_Inicial As Date, Data_Final As Date, Caminho As String) Implements IImpressorasFiscais.Gerar_Espelho_MFD
-        Escrever(Caminho, "Espelho da MFD", Documentos.Where(Function(D) Data(D).Date >= Data_Inicial.Date AndAlso Data(D).Date <= Data_Final.Date))
+        Escrever(Caminho, "Espelho da MFD", Do_Periodo(Data_Inicial, Data_Final))
     End Sub
 
     Private Sub Escrever(Caminho As String, Titulo As String, Escolhidos As IEnumerable(Of XElement))

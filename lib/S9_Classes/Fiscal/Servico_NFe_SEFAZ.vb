@@ -39,9 +39,13 @@ Public Class Servico_NFe_SEFAZ
         Return "1" & Classe_Movimento_NFe.Codigo_UF(UF).ToString("00") & Date.Today.ToString("yy") & Sequencia.ToString("0000000000")
     End Function
 
-    Private Shared Function Agora() As XElement
-        Return New XElement(N + "dhRecbto", DateTimeOffset.Now.ToString("yyyy-MM-ddTHH:mm:sszzz"))
+    ''' <summary>The time of the answer, under the name given (by default the time received, dhRecbto).</summary>
+    Private Shared Function Agora(Optional Nome As String = "dhRecbto") As XElement
+        Return New XElement(N + Nome, DateTimeOffset.Now.ToString("yyyy-MM-ddTHH:mm:sszzz"))
     End Function
+
+    ''' <summary>The refusal of a request whose signature does not verify.</summary>
+    Private Shared ReadOnly Assinatura_Difere As String() = {"297", "Rejeição: Assinatura difere do calculado"}
 
     ''' <summary>An answer (versao 4.00): its environment, status and reason, then the content given.</summary>
     Private Shared Function Retorno(Nome As String, Producao As Boolean, cStat As String, xMotivo As String, ParamArray Conteudo() As Object) As XElement
@@ -108,7 +112,7 @@ Public Class Servico_NFe_SEFAZ
     ''' and check digit), a number of the issuer, model and series already authorised or voided.
     ''' </summary>
     Private Function Recusa_Nota(NFe As XElement, Chave As String) As String()
-        If Not Assinatura_Confere(NFe) Then Return {"297", "Rejeição: Assinatura difere do calculado"}
+        If Not Assinatura_Confere(NFe) Then Return Assinatura_Difere
         Dim Campo = Function(Grupo As String, Nome As String) If(NFe.Element(N + "infNFe").Element(N + Grupo)?.Element(N + Nome)?.Value, "")
         Dim Inteiro = Function(Nome As String, Formato As String) CInt(Val(Campo("ide", Nome))).ToString(Formato)
         Dim Campos As String = Campo("ide", "cUF") & DateTimeOffset.Parse(Campo("ide", "dhEmi")).ToString("yyMM") & Campo("emit", "CNPJ") & Inteiro("mod", "00") &
@@ -160,7 +164,7 @@ Public Class Servico_NFe_SEFAZ
         Dim Autorizada = Nota(Campo("chNFe"))
         Dim Recusa As String() = Nothing
         If Not Assinatura_Confere(Evento) Then
-            Recusa = {"297", "Rejeição: Assinatura difere do calculado"}
+            Recusa = Assinatura_Difere
         ElseIf Autorizada Is Nothing Then
             Recusa = {"494", "Rejeição: Chave de Acesso inexistente"}
         ElseIf Autorizada.@Situacao = "101" Then
@@ -174,7 +178,7 @@ Public Class Servico_NFe_SEFAZ
                                      New XElement(N + "cStat", If(Recusa Is Nothing, "135", Recusa(0))),
                                      New XElement(N + "xMotivo", If(Recusa Is Nothing, "Evento registrado e vinculado a NF-e", Recusa(1))),
                                      New XElement(N + "chNFe", Campo("chNFe")), New XElement(N + "tpEvento", Campo("tpEvento")), New XElement(N + "nSeqEvento", Campo("nSeqEvento")),
-                                     New XElement(N + "dhRegEvento", DateTimeOffset.Now.ToString("yyyy-MM-ddTHH:mm:sszzz")))
+                                     Agora("dhRegEvento"))
         If Recusa Is Nothing Then
             Resposta.Add(New XElement(N + "nProt", Protocolo(UF)))
             Autorizada.Add(New XElement(N + "procEventoNFe", New XAttribute("versao", "1.00"), Evento, New XElement(N + "retEvento", New XAttribute("versao", "1.00"), Resposta)))
@@ -195,7 +199,7 @@ Public Class Servico_NFe_SEFAZ
         ' The NSU of a note is its place among the notes kept.
         Dim Notas = _Base.Elements("Nota").Select(Function(X, I) New With {.NSU = I + 1L, .Nota = X}).
                         Where(Function(D) D.Nota.@Destinatario = CNPJ AndAlso If(Chave Is Nothing, D.NSU > Ultimo_NSU, D.Nota.@Chave = Chave)).ToList()
-        Dim Momento = New XElement(N + "dhResp", DateTimeOffset.Now.ToString("yyyy-MM-ddTHH:mm:sszzz"))
+        Dim Momento = Agora("dhResp")
         Dim Maximo = New XElement(N + "maxNSU", _Base.Elements("Nota").Count().ToString("000000000000000"))
         If Notas.Count = 0 Then Return Retorno("retDistDFeInt", Ambiente_Producao, "137", "Nenhum documento localizado", Momento, New XElement(N + "ultNSU", Ultimo_NSU.ToString("000000000000000")), Maximo).ToString()
         Return Retorno("retDistDFeInt", Ambiente_Producao, "138", "Documento localizado", Momento, New XElement(N + "ultNSU", Notas.Last().NSU.ToString("000000000000000")), Maximo,
@@ -224,7 +228,7 @@ Public Class Servico_NFe_SEFAZ
         Dim Serie As String = Campo("CNPJ") & CInt(Val(Campo("mod"))).ToString("00") & CInt(Val(Campo("serie"))).ToString("000")
         Dim Inicial As Integer = CInt(Val(Campo("nNFIni"))), Final As Integer = CInt(Val(Campo("nNFFin")))
         Dim Usado = _Base.Elements("Nota").Any(Function(X) X.@Chave.Substring(6, 19) = Serie AndAlso CInt(X.@Chave.Substring(25, 9)) >= Inicial AndAlso CInt(X.@Chave.Substring(25, 9)) <= Final)
-        Dim Recusa As String() = If(Not Assinatura_Confere(Pedido), {"297", "Rejeição: Assinatura difere do calculado"},
+        Dim Recusa As String() = If(Not Assinatura_Confere(Pedido), Assinatura_Difere,
                                  If(Usado, {"241", "Rejeição: Um número da faixa já foi utilizado"},
                                  If(Inutilizado(Serie, Inicial, Final), {"256", "Rejeição: Uma NF-e da faixa já está inutilizada na Base de dados da SEFAZ"}, Nothing)))
         Dim Resposta As New XElement(N + "infInut", New XElement(N + "tpAmb", If(Ambiente_Producao, "1", "2")),
