@@ -31,4 +31,32 @@ Public Class Tabelas_Preco_Divisao_Testes
         Assert.Equal("Tipo de Intervalo", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Classe_Configuracoes_Tabelas_Divisao.Validar_Parcela(Parcela, Plano)).Nome_Campo)
     End Sub
 
+    ''' <summary>
+    ''' On a price table just written, the plan tab's boxes (their bindings) take installments 1 and 2 of 50 % each, Incluir
+    ''' adds each (after setting the table's order on the typed installment, as the screen does) and Gravar writes both with
+    ''' the table; a third of 10 % is refused.
+    ''' </summary>
+    <Fact>
+    Public Sub Parcelas_Digitadas_No_Plano_Sao_Gravadas_Com_A_Tabela()
+        Const Painel = "UC_Configura_Preco_Plano_Pagamento"
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Tabelas As New Classe_Tabelas_Preco
+                Tabelas.Nova_Linha()
+                Tabelas.Linha.Nome = "Varejo"
+                Tabelas.Gravar_Linha()
+                Dim Plano = Tabelas.Controlador_Configura_Tabela_Divisao
+                For Each Parcela In {1, 2, 3}
+                    Campos_Ligados_Testes.Escrever(Tabelas, Campos_Ligados_Testes.Caminho(Painel, "Parcela", "Valor"), Parcela)
+                    Campos_Ligados_Testes.Escrever(Tabelas, Campos_Ligados_Testes.Caminho(Painel, "Tipo_Intervalo", "SelectedValue"), "M")
+                    Campos_Ligados_Testes.Escrever(Tabelas, Campos_Ligados_Testes.Caminho(Painel, "Perc_Total", "Valor"), If(Parcela = 3, 10D, 50D))
+                    Plano.Linha.Ordem_Configuracao_Tabela = Tabelas.Linha.Ordem
+                    If Parcela = 3 Then Assert.Throws(Of Valor_Fora_Limites)(Sub() Plano.Adiciona_Parcela()) Else Plano.Adiciona_Parcela()
+                    Plano.Nova_Linha(Tabelas.Linha.Ordem)
+                Next
+                Tabelas.Gravar_Linha()
+            End Sub)
+        Assert.Equal(2, Servidor.Comandos.Where(Function(C) C.StartsWith("INSERT [dbo].[View_Configuracoes_Tabelas_Divisao](")).Count())
+    End Sub
+
 End Class

@@ -24,7 +24,7 @@ Public Class Classe_Configuracoes_Tabelas_Divisao
     ''' <summary>Whether the interval type of the installment may be chosen (the screen binds its field to it).</summary>
     Public Property Permitir_Selecionar_Tipo_Intervalo As Boolean = True
 
-    ''' <summary>Lists the installments of the table, by number.</summary>
+    ''' <summary>Lists the installments of the table, by number, and starts the installment to be typed.</summary>
     Public Overloads Sub Pesquisar(Ordem_Tabela As Integer)
         Ordem_Configuracao_Tabela = Ordem_Tabela
         Contexto_Lista = Nothing
@@ -33,6 +33,7 @@ Public Class Classe_Configuracoes_Tabelas_Divisao
             Lista.Add(Parcela)
         Next
         Envia_Propriedade_Alterada("Lista_Tem_Registros")
+        Nova_Linha(Ordem_Tabela)
     End Sub
 
     ''' <summary>Starts a new installment of the table, numbered after the last one.</summary>
