@@ -115,6 +115,36 @@ Public Class Hub_ProdServ_Testes
         Assert.Equal({5}, Classe_Contagem_Estoque.Produtos_Da_Contagem(Produtos, Fornecedores, New Contagem_Estoque With {.Tipo_Produtos = "12", .Ordem_Fornecedor = 9}).Select(Function(P) P.Ordem).ToArray())
     End Sub
 
+    ''' <summary>
+    ''' A count started with the data panel's boxes (their bindings) is of the kind chosen (Lote) and lists its products as
+    ''' the filters say: inactive ones only with Incluir Inativos, only internal use ones with Incluir Somente Uso Interno,
+    ''' none at stock 0 with Não Incluir Estoque Zero.
+    ''' </summary>
+    <Fact>
+    Public Sub Contagem_Grava_O_Tipo_E_Lista_Os_Produtos_Pelos_Filtros_Marcados()
+        Dim Produtos = {New Prod_Serv With {.Ordem = 1, .Tipo = "L"}, New Prod_Serv With {.Ordem = 2, .Tipo = "L", .Inativo = True},
+                        New Prod_Serv With {.Ordem = 3, .Tipo = "L", .Uso_Interno = True}}
+        Dim Servidor As Sem_Servidor = Nothing
+        Dim Listados = Function(Filtro As String) As Integer()
+                           Servidor = Consultas_Traduzidas_Testes.Servidor(
+                               Sub()
+                                   Dim Contagem As New Classe_Contagem_Estoque
+                                   Contagem.Nova_Linha()
+                                   Contagem.Linha.Descricao = "Lotes"
+                                   Campos_Ligados_Testes.Escrever(Contagem, Campos_Ligados_Testes.Caminho("UC_Contagem_Dados", "Tipo_Produtos", "SelectedValue"), "L")
+                                   If Filtro <> "" Then Campos_Ligados_Testes.Escrever(Contagem, Campos_Ligados_Testes.Caminho("UC_Contagem_Dados", Filtro, "IsChecked"), True)
+                                   Contagem.Gravar().Wait()
+                               End Sub, New Dictionary(Of String, IEnumerable) From {{"Prod_Serv", Produtos}})
+                           Return Enumerable.Range(0, Servidor.Comandos.Count).Where(Function(I) Servidor.Comandos(I).StartsWith("INSERT [dbo].[Contagem_Estoque_Itens](")).
+                               Select(Function(I) CInt(Servidor.Valores(I)("Ordem_Prod_Serv"))).ToArray()
+                       End Function
+        Assert.Equal({1, 3}, Listados(""))
+        Assert.Equal("L", CStr(Servidor.Inserida("Contagem_Estoque")("Tipo_Produtos")))
+        Assert.Equal({1, 2, 3}, Listados("Incluir_Inativos"))
+        Assert.Equal({3}, Listados("Incluir_Somente_Uso_Interno"))
+        Assert.Empty(Listados("Nao_Incluir_Estoque_Zero"))
+    End Sub
+
     <Fact>
     Public Sub Acerto_Da_Contagem_Corrige_So_Os_Itens_Digitados_Com_Diferenca()
         Dim Itens = {New Contagem_Estoque_Itens With {.Ordem = 1, .Qtde_Existente = 5, .Qtde_Digitada = 5},

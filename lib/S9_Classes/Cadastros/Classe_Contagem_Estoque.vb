@@ -94,6 +94,16 @@ Public Class Classe_Contagem_Estoque
         End Get
     End Property
 
+    ''' <summary>
+    ''' The filters of a new count (the data panel's boxes): inactive products are left out unless Incluir_Inativos, only
+    ''' products of internal use with Incluir_Somente_Uso_Interno, and items by the stock they have.
+    ''' </summary>
+    Public Property Incluir_Inativos As Boolean
+    Public Property Nao_Incluir_Estoque_Zero As Boolean
+    Public Property Nao_Incluir_Estoque_Negativo As Boolean
+    Public Property Incluir_Somente_Estoque_Negativo As Boolean
+    Public Property Incluir_Somente_Uso_Interno As Boolean
+
     ''' <summary>How many items had a difference in the last Acertar_Estoque.</summary>
     Public Property Quantidade_Diferencas As Integer
 
@@ -228,7 +238,7 @@ Public Class Classe_Contagem_Estoque
         Return Consulta
     End Function
 
-    ''' <summary>Writes the items of a new count: one per product, grid item or edition, with the stock of the branch now.</summary>
+    ''' <summary>Writes the items of a new count: one per product, grid item or edition, with the stock of the branch now, as the filters ask.</summary>
     Private Sub Listar_Produtos(Contagem As Contagem_Estoque)
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
             Dim Produtos = Produtos_Da_Contagem(Contexto.Set(Of Prod_Serv)().AsNoTracking(), Contexto.Set(Of Prod_Serv_Fornecedores)().AsNoTracking(), Contagem).ToList()
@@ -237,6 +247,7 @@ Public Class Classe_Contagem_Estoque
                                   Select(Function(L) L.Ordem_Prod_Serv).ToList()
                 Produtos = Produtos.Where(Function(P) Localizados.Contains(P.Ordem)).ToList()
             End If
+            Produtos = Produtos.Where(Function(P) (Incluir_Inativos OrElse Not P.Inativo) AndAlso (P.Uso_Interno OrElse Not Incluir_Somente_Uso_Interno)).ToList()
             Dim Ordens = Produtos.Select(Function(P) P.Ordem).ToList()
             Dim Grades = Contexto.Set(Of View_Prod_Serv_Grade)().AsNoTracking().Where(Function(G) Ordens.Contains(G.Ordem_Prod_Serv.Value)).ToList()
             Dim Edicoes = Contexto.Set(Of View_Prod_Serv_Edicao)().AsNoTracking().Where(Function(E) Ordens.Contains(E.Ordem_Prod_Serv)).ToList()
@@ -257,6 +268,7 @@ Public Class Classe_Contagem_Estoque
                 End If
                 For Each V In Variacoes
                     Dim Existente = Funcoes_Util_Dados.Saldo_Estoque(Itens, Movimentos, Lotes, Series, Contagem.Ordem_Filial, Produto.Ordem, V(1), V(0), V(2), 0, 0, 0)
+                    If (Nao_Incluir_Estoque_Zero AndAlso Existente = 0) OrElse (Nao_Incluir_Estoque_Negativo AndAlso Existente < 0) OrElse (Incluir_Somente_Estoque_Negativo AndAlso Existente >= 0) Then Continue For
                     Contexto.Set(Of Contagem_Estoque_Itens)().Add(New Contagem_Estoque_Itens With {.Ordem_Contagem_Estoque = Contagem.Ordem, .Ordem_Prod_Serv = Produto.Ordem,
                                                                                                    .Ordem_Cor = V(0), .Ordem_Tamanho = V(1), .Ordem_Edicao = V(2), .Qtde_Existente = Existente})
                 Next
