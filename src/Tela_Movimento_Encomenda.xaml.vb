@@ -66,7 +66,7 @@ Partial Public Class Tela_Movimento_Encomendas
     Public ReadOnly Property Controlador_Encomendas() As Classe_Movimento_Encomendas
         Get
             If _Controlador_Encomendas Is Nothing Then
-                _Controlador_Encomendas = New Classe_Movimento_Encomendas
+                _Controlador_Encomendas = Controlador_Encomendas_Gerar_Pedidos.Controlador_Encomenda
             End If
             Return _Controlador_Encomendas
         End Get

@@ -117,4 +117,29 @@ Public Class Hub_Entrada_Encomendas_Testes
         Assert.Equal(7.5D, CDec(Item("Preco_Unitario")))
     End Sub
 
+    ''' <summary>
+    ''' Gerar Pedido on the orders screen with no purchase order operation opens the purchase orders' settings; the operation
+    ''' typed there (OP) and written is the one the next Gerar Pedido sees and writes the order's purchase order with.
+    ''' </summary>
+    <Fact>
+    Public Sub Operacao_Configurada_Pelo_Gerar_Pedido_E_A_Do_Pedido_Da_Encomenda()
+        Const Painel = "UC_Encomenda_Pedido_Compra_Configuracoes"
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {
+            {"Encomendas", {New Encomendas With {.Ordem = 1, .Ordem_Fornecedor = 9, .Ordem_Filial = 3, .Ordem_Prod_Serv = 5, .Quantidade = 2D}}},
+            {"Prod_Serv", {New Prod_Serv With {.Ordem = 5, .Codigo = "P5", .Nome = "Produto", .Tipo = "P"}}},
+            {"Operacoes", {New Operacoes With {.Ordem = 6, .Codigo = "OP", .Nome = "Pedido de compra"}}}}
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Compra As New Classe_Movimento_Encomendas_Pedido_Compra
+                Dim Encomendas = Compra.Controlador_Encomenda
+                Encomendas.Acha1(1L)
+                Assert.Equal(0, Encomendas.Controlador_Configuracao.ORDEM_MOVIMENTO_PEDIDO_COMPRA)
+                Campos_Ligados_Testes.Escrever(Campos_Ligados_Testes.Ler(Compra, Campos_Ligados_Testes.Caminho(Painel, "Operacao", "DataContext")), Campos_Ligados_Testes.Caminho(Painel, "Operacao", "Text"), "OP")
+                Compra.Controlador_Configuracoes.Salvar_Configuracoes(False)
+                Assert.Equal(6, Encomendas.Controlador_Configuracao.ORDEM_MOVIMENTO_PEDIDO_COMPRA)
+                Encomendas.Consultar_Pedido_Compra_Encomenda().Wait()
+            End Sub, Linhas)
+        Assert.Equal(6, CInt(Servidor.Inserida("View_Movimento_Pesquisa")("Ordem_Operacao")))
+    End Sub
+
 End Class

@@ -32,11 +32,10 @@ Public Class Classe_Movimento_Encomendas_Pedido_Compra
         End Get
     End Property
 
-    Private _Controlador_Configuracoes As Classe_Movimento_Encomendas_Configuracoes
+    ''' <summary>The settings of the orders (Controlador_Encomenda's: what is set here is what the orders read).</summary>
     Public ReadOnly Property Controlador_Configuracoes As Classe_Movimento_Encomendas_Configuracoes
         Get
-            If _Controlador_Configuracoes Is Nothing Then _Controlador_Configuracoes = New Classe_Movimento_Encomendas_Configuracoes
-            Return _Controlador_Configuracoes
+            Return Controlador_Encomenda.Controlador_Configuracao
         End Get
     End Property
 
