@@ -37,6 +37,8 @@ Public Class Tela_Manutencao_Series
                 "Estilo_Borda_Externa_Movimento", "Estilo_Expander_Busca_Movimento", True, True)
 
         _Detalhe_Prod_Serv_Serie = New Detalhes_Sub_Tabela(Of Prod_Serv_Serie)(Ambiente.Banco_Dados.Conexao_Shop9, "Serie", "Serie", "Ordem")
+        ' A typed serial is looked up among the chosen product's, as the search lists them.
+        _Detalhe_Prod_Serv_Serie.Filtro = Function(F) F.Ordem_Prod_Serv = _Detalhe_Prod_Serv.Linha_Detalhe.Ordem
 
         Reiniciar(True)
 
