@@ -14,7 +14,7 @@ Partial Public Class Tela_SAT_Exportar_XML
     ''' Runs the export behind a wait overlay and reports how many notes were written. Validation
     ''' errors are routed to the input field they name.
     ''' </summary>
-    Private Async Sub B_Exportar_Click(sender As Object, e As RoutedEventArgs)
+    Private Async Sub B_Exportar_Click(sender As Object, e As RoutedEventArgs) Handles Botoes_Controle_Tela.Salvar
 
         Dim wsEspera As New S9_Funcoes.Espera_Circular
         ' The exception is kept and handled after the Try, because VB does not allow Await inside
