@@ -119,6 +119,20 @@ Public Class NFe_Testes
         Assert.Equal(Item.Preco_Total_Com_Desconto, Nota.Valor_Total)
     End Sub
 
+    ''' <summary>A sale of P1 2 x 10,00 with 2,00 off its total: its CF-e and its note carry the discount on the item, 18,00 as the sale.</summary>
+    <Fact>
+    Public Sub Desconto_No_Total_Da_Venda_Vai_Ao_Item_Do_CFe_E_Da_Nota()
+        Dim Venda As New Movimento With {.Preco_Final_Somado = 18D, .Desconto_Total_Prod = 2D}
+        Dim Itens = {New View_Movimento_Prod_Serv With {.Codigo = "P1", .Quantidade = 2, .Preco_Unitario = 10D, .Preco_Total_Com_Desconto = 20D,
+                                                        .ICMS_CST_CSOSN = "40", .PIS_COFINS_CST = "49"}}
+        Dim CFe = XDocument.Parse(Classe_Movimento_SAT.Montar_XML_CFe(Venda, Itens, Nothing, "", "", "1", "", "", {New KeyValuePair(Of String, Decimal)("01", 18D)}))
+        Assert.Equal("2.00", CFe.Descendants("vDesc").Single().Value)
+        Dim Nota As New View_Movimento_Resumo_NFe With {.Modelo = "55", .Serie = "1", .Numero = 14, .Tipo_Movimento = "S", .Data_Emissao = New Date(2024, 5, 2)}
+        Montar_XML_NFe(Nota, "SP", "12345678000195", "Loja", "", Nothing, Itens, "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, False, Com_NCM,
+                       Dados:=New Dados_Nota With {.Movimento = Venda})
+        Assert.Equal(18D, Nota.Valor_Total)
+    End Sub
+
     <Fact>
     Public Sub XML_Da_Nota_Da_A_Cada_Item_O_Seu_CFOP()
         Dim Nota As New View_Movimento_Resumo_NFe With {.Modelo = "55", .Serie = "1", .Numero = 12, .Tipo_Movimento = "S", .Data_Emissao = New Date(2024, 5, 2)}

@@ -588,7 +588,7 @@ Public Class Classe_Movimento_NFe
             Dim Dados_Da_Nota As New Dados_Nota With {
                 .Emitente = Emitente, .Municipio_Emitente = Municipio(Emitente.Ordem_Cidade), .Municipio_Destinatario = Municipio(Ordens_Cidades(1)),
                 .Saida = If(Modelo_Nota = "65", Nothing, Dados_Hora_Saida_NFe.Data_Hora()), .Contingencia = Classe_NFe_Contingencia.Contingencia_Atual(Identificacao),
-                .Pagamentos = Pagamentos_Movimento(Contexto, Ordem_Movimento)}
+                .Pagamentos = Pagamentos_Movimento(Contexto, Ordem_Movimento), .Movimento = Movimento.Linha}
             With Nota
                 .Sequencia = Movimento.Linha.Sequencia
                 .Tipo_Movimento = If(Entrada, "E", "S")
@@ -903,7 +903,8 @@ Public Class Classe_Movimento_NFe
     ''' <summary>
     ''' What the note takes beyond its items: the issuer's branch (address, phone, tax regime CRT, NFC-e token and its
     ''' identifier), the IBGE codes of the issuer's and the recipient's cities, the date and time of exit, the
-    ''' contingency in force and the payments (form of the note, tPag, and value).
+    ''' contingency in force, the payments (form of the note, tPag, and value) and the movement, whose discount on the total
+    ''' falls on the items (Descontos_Itens).
     ''' </summary>
     Public Class Dados_Nota
         Public Property Emitente As New Filiais
@@ -912,6 +913,7 @@ Public Class Classe_Movimento_NFe
         Public Property Saida As Date?
         Public Property Contingencia As NFe_Contingencia
         Public Property Pagamentos As New List(Of KeyValuePair(Of String, Decimal))
+        Public Property Movimento As New Movimento
     End Class
 
     ''' <summary>The taxes of the items summed into the note's totals (ICMSTot).</summary>
@@ -945,6 +947,7 @@ Public Class Classe_Movimento_NFe
         Nota.Chave_Acesso = Chave
         Dim NFCe As Boolean = Nota.Modelo = "65"
         If Dados Is Nothing Then Dados = New Dados_Nota
+        Dim Descontos = Classe_Movimento_Descontos_Sobre_Itens.Descontos_Itens(Dados.Movimento, Itens.ToList())
         Dim Digitos = Function(Texto As String) JaltaRio_Funcoes.Extensoes_String.Somente_Numeros(If(Texto, ""))
         Dim Data_Hora = Function(Data As Date) Data.ToString("yyyy-MM-ddTHH:mm:sszzz", Cultura)
 
@@ -959,7 +962,7 @@ Public Class Classe_Movimento_NFe
             End If
             Dim Unidade As String = If(String.IsNullOrEmpty(Dados_Item.Unidade), "UN", Dados_Item.Unidade)
             Dim Valor_Produto As Decimal = Math.Round(Item.Quantidade * Item.Preco_Unitario, 2, MidpointRounding.AwayFromZero)
-            Dim Desconto As Decimal = Item.Desconto_Valor
+            Dim Desconto As Decimal = Descontos(Item)
             Dim CFOP_Item As String = If(String.IsNullOrEmpty(Item.Codigo_CFOP_Prod_NF), Item.CFOP_NF, Item.Codigo_CFOP_Prod_NF)
             Total_Produtos += Valor_Produto
             Total_Desconto += Desconto

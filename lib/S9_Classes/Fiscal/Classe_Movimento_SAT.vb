@@ -146,7 +146,7 @@ Public Class Classe_Movimento_SAT
     ''' <summary>
     ''' The CF-e of a sale as the SAT takes it (input data, layout 0.08): the software house and its signature, the
     ''' register, the issuer, the consumer's CPF or CNPJ when given, one det per item (code, name, NCM, CFOP, unit,
-    ''' quantity, unit price, discount; ICMS of its CST/CSOSN with the item's rate, PIS and COFINS of their CST at the
+    ''' quantity, unit price, discount with its share of the sale's, Descontos_Itens; ICMS of its CST/CSOSN with the item's rate, PIS and COFINS of their CST at the
     ''' tax class's rates, each the item's else its class's) and the payments (form code and value).
     ''' </summary>
     Public Shared Function Montar_XML_CFe(Venda As Movimento, Itens As IEnumerable(Of View_Movimento_Prod_Serv),
@@ -161,6 +161,7 @@ Public Class Classe_Movimento_SAT
             New XElement("emit", New XElement("CNPJ", Digitos(CNPJ_Emitente)), New XElement("IE", Digitos(IE_Emitente)), New XElement("indRatISSQN", "N")),
             Destinatario_CFe(Venda.NFCE_Cupom_Documento_Cliente))
         Dim Numero_Item As Integer = 0
+        Dim Descontos = Classe_Movimento_Descontos_Sobre_Itens.Descontos_Itens(Venda, Itens.ToList())
         For Each Item In Itens
             Numero_Item += 1
             Dim Dados = If(Dados_Itens Is Nothing, Nothing, Dados_Itens(Item))
@@ -171,8 +172,8 @@ Public Class Classe_Movimento_SAT
             Produto.Add(New XElement("CFOP", If(String.IsNullOrEmpty(Item.Codigo_CFOP_Prod_NF), Item.CFOP_NF, Item.Codigo_CFOP_Prod_NF)),
                         New XElement("uCom", If(Dados.Unidade = "", "UN", Dados.Unidade)), New XElement("qCom", Item.Quantidade.ToString("0.0000", Cultura)),
                         New XElement("vUnCom", Item.Preco_Unitario.ToString("0.00##", Cultura)), New XElement("indRegra", "A"))
-            If Item.Desconto_Valor > 0 Then Produto.Add(New XElement("vDesc", Texto2(Item.Desconto_Valor)))
-            Dim Valor_Item As Decimal = Math.Round(Item.Quantidade * Item.Preco_Unitario, 2, MidpointRounding.AwayFromZero) - Item.Desconto_Valor
+            If Descontos(Item) > 0 Then Produto.Add(New XElement("vDesc", Texto2(Descontos(Item))))
+            Dim Valor_Item As Decimal = Math.Round(Item.Quantidade * Item.Preco_Unitario, 2, MidpointRounding.AwayFromZero) - Descontos(Item)
 
             Dim CST As String = If(String.IsNullOrWhiteSpace(Item.ICMS_CST_CSOSN), If(Classe Is Nothing, "", If(Classe.ICMS_CST_CSOSN, "")), Item.ICMS_CST_CSOSN).Trim()
             If CST = "" Then Throw New InvalidOperationException("O item " & Item.Codigo & " não tem CST/CSOSN de ICMS.")

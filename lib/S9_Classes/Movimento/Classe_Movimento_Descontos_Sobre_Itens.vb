@@ -1,4 +1,5 @@
 Imports S9_Ambiente.Enumerador
+Imports S9_Classe_Dados
 
 ''' <summary>
 ''' The spreading of a movement's new discount or surcharge (the discount screen's
@@ -79,6 +80,25 @@ Public Class Classe_Movimento_Descontos_Sobre_Itens
             Distribuido += Parte
         Next
         Return Partes
+    End Function
+
+    ''' <summary>
+    ''' Each item's discount in a fiscal document of the movement: its own (Desconto_Valor) and its share of the
+    ''' movement's discount on the total, that of products over the products, of services over the services and the
+    ''' general one over all the items, in proportion to their totals (Ratear).
+    ''' </summary>
+    Public Shared Function Descontos_Itens(Movimento As Movimento, Itens As IList(Of View_Movimento_Prod_Serv)) As Dictionary(Of View_Movimento_Prod_Serv, Decimal)
+        Dim Servico = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Tipos_Prod_Serv.Servico))
+        Dim Descontos = Itens.ToDictionary(Function(I) I, Function(I) I.Desconto_Valor)
+        For Each Parte In {Tuple.Create(Itens.Where(Function(I) I.Tipo <> Servico).ToList(), Movimento.Desconto_Total_Prod),
+                           Tuple.Create(Itens.Where(Function(I) I.Tipo = Servico).ToList(), Movimento.Desconto_Total_Serv),
+                           Tuple.Create(Itens.ToList(), Movimento.Desconto_Total_Geral)}
+            Dim Partes = Ratear(Parte.Item1.Select(Function(I) I.Preco_Total_Com_Desconto).ToList(), Parte.Item2)
+            For i = 0 To Partes.Count - 1
+                Descontos(Parte.Item1(i)) += Partes(i)
+            Next
+        Next
+        Return Descontos
     End Function
 
 End Class
