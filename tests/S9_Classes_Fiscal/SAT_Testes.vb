@@ -95,6 +95,9 @@ Public Class SAT_Testes
                     Sub()
                         S9_Ambiente.Ambiente.Filial_Atual.Instancia = New Filiais With {.Ordem = 3, .UF = "SP", .CNPJ = "12345678000195"}
                         Venda.Controlador_Movimento_SAT.Cancelar()
+                        ' Read again as its export reads it, on the same screen.
+                        Venda.Controlador_Documentos_Fiscais.Pesquisar(Venda.Linha.Ordem)
+                        Assert.StartsWith("<CFeCanc>", Venda.Controlador_Documentos_Fiscais.Resumo_Documento("59").XML_Cancelamento)
                     End Sub, Linhas).Atualizada("Movimento_Documentos_Fiscais")
                 Assert.Contains(True, Cancelamento.Values)
                 Assert.Contains(Cancelamento.Values.OfType(Of String)(), Function(XML) XML.StartsWith("<CFeCanc>"))

@@ -271,6 +271,7 @@ Public Class Classe_Movimento_SAT
             Contexto.SaveChanges()
         End Using
         CFe.Documento_Cancelado = True
+        CFe.XML_Cancelamento = Arquivo_CFe(Resposta)
     End Sub
 
     ''' <summary>
