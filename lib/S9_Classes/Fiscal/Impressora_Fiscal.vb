@@ -41,6 +41,8 @@ Public Class Impressora_Fiscal
     Public Sub New()
         _Memoria = If(IO.File.Exists(_Arquivo), XElement.Load(_Arquivo),
                       New XElement("Impressora_Fiscal", New XAttribute("Numero_Serie", "ECF" & New Random().Next(100000000, 999999999)), New XAttribute("Data", Date.Today)))
+        ' Kept at once, so the printer is the same one from its first start on.
+        If Not IO.File.Exists(_Arquivo) Then Gravar()
     End Sub
 
     Public Property Estado_Impressora As Fiscal_Estado_ECF = Fiscal_Estado_ECF.Livre Implements IImpressorasFiscais.Estado_Impressora
