@@ -73,14 +73,12 @@ Class Application
             Ambiente.Caixa_Atual.Codigo = Caixa.Codigo
             Ambiente.Caixa_Atual.Nome = Caixa.Nome
 
-            ' The fiscal edition works with the branch's latest fiscal parameters, as their screen leaves them when saved.
-            If Ambiente.Fiscal.Geral.Executando_Fiscal Then
-                Dim Parametros = Contexto.Set(Of Parametros_Fiscal)().Where(Function(P) P.Ordem_Filial = Ordem_Filial).OrderByDescending(Function(P) P.Ordem).FirstOrDefault()
-                If Parametros IsNot Nothing Then
-                    Ambiente.Fiscal.Geral.Instancia.Ordem_Parametros_Fiscal = Parametros.Ordem
-                    Ambiente.Fiscal.Geral.Instancia.Somente_Cadastro = Parametros.Somente_Cadastro
-                    Ambiente.Fiscal.Geral.Instancia.Estado = Parametros.Estado
-                End If
+            ' Either edition works with the branch's latest fiscal parameters, as their screen leaves them when saved.
+            Dim Parametros = Contexto.Set(Of Parametros_Fiscal)().Where(Function(P) P.Ordem_Filial = Ordem_Filial).OrderByDescending(Function(P) P.Ordem).FirstOrDefault()
+            If Parametros IsNot Nothing Then
+                Ambiente.Fiscal.Geral.Instancia.Ordem_Parametros_Fiscal = Parametros.Ordem
+                Ambiente.Fiscal.Geral.Instancia.Somente_Cadastro = Parametros.Somente_Cadastro
+                Ambiente.Fiscal.Geral.Instancia.Estado = Parametros.Estado
             End If
         End Using
     End Sub
