@@ -99,4 +99,25 @@ Public Class Lancamento_Contas_Testes
         Assert.Equal({CObj(244D), 2, 4}, {Gravada("Valor_Total"), Gravada("Ordem_Banco"), Gravada("Ordem_Administradora_Cartao")})
     End Sub
 
+    ''' <summary>
+    ''' "Repetir no próximo mês" refuses an account that is no forecast under the name the screen marks (Conta Prevista);
+    ''' a forecast "Luz" of 200 with interest 5 and fine 2 is repeated with its parts, kind and total.
+    ''' </summary>
+    <Fact>
+    Public Sub Conta_Prevista_Repetida_Leva_As_Partes_E_O_Tipo()
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Controlador As New Classe_Financeiro_Contas_Lancamento_v2(Pagar_Receber.Pagar, Tela_De_Origem.Contas_A_Pagar)
+                Controlador.Detalhe_Cli_For.Desabilita_Buscas = True
+                Controlador.Detalhe_Plano_Contas3.Desabilita_Buscas = True
+                Controlador.Linha = New Financeiro_Contas With {.Ordem = 9, .Descricao = "Luz", .Tipo_Conta = "B", .Valor_Base = 200D, .Valor_Juros = 5D, .Valor_Multa = 2D,
+                                                               .Valor_Total = 207D, .Ordem_Cli_For = 5, .Ordem_Plano_Contas3 = 200, .Data_Vencimento = Date.Today}
+                Assert.Equal("Conta Prevista", Assert.Throws(Of Campo_Incorreto)(Sub() Controlador.Gerar_Conta_Prevista()).Nome_Campo)
+                Controlador.Linha.Conta_Prevista = True
+                Controlador.Gerar_Conta_Prevista()
+            End Sub)
+        Dim Gravada = Servidor.Inserida("Financeiro_Contas")
+        Assert.Equal({CObj(200D), 5D, 2D, 207D, "B"}, {Gravada("Valor_Base"), Gravada("Valor_Juros"), Gravada("Valor_Multa"), Gravada("Valor_Total"), Gravada("Tipo_Conta")})
+    End Sub
+
 End Class

@@ -183,7 +183,7 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
     ''' </summary>
     Public Sub Gerar_Conta_Prevista()
         If Linha Is Nothing OrElse Linha.Ordem = 0 OrElse Not Linha.Conta_Prevista Then
-            Throw New Campo_Incorreto("Conta_Prevista", "Só uma conta prevista gravada pode ser repetida.")
+            Throw New Campo_Incorreto("Conta Prevista", "Só uma conta prevista gravada pode ser repetida.")
         End If
         Dim Original = Linha
         Nova_Linha()
@@ -191,7 +191,12 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
             .Conta_Prevista = True
             .Descricao = Original.Descricao
             .Tipo = Original.Tipo
+            .Tipo_Conta = Original.Tipo_Conta
             .Valor_Base = Original.Valor_Base
+            .Valor_Juros = Original.Valor_Juros
+            .Valor_Multa = Original.Valor_Multa
+            .Valor_Desconto = Original.Valor_Desconto
+            .Valor_Protesto = Original.Valor_Protesto
             .Valor_Total = Original.Valor_Total
             .Ordem_Cli_For = Original.Ordem_Cli_For
             .Ordem_Plano_Contas3 = Original.Ordem_Plano_Contas3
