@@ -30,7 +30,10 @@ Partial Public Module Funcoes_Util_Dados
         End Using
     End Function
 
-    ''' <summary>The entries less the exits of Retorna_Estoque over the rows given; a lot counts its own quantity, a serial one unit.</summary>
+    ''' <summary>
+    ''' The entries less the exits of Retorna_Estoque over the rows given, each item with the quantity effected of it (all
+    ''' of it, or what was delivered of a future-delivery sale); a lot counts its own quantity, a serial one unit.
+    ''' </summary>
     Public Function Saldo_Estoque(Itens As IQueryable(Of View_Movimento_Prod_Serv), Movimentos As IQueryable(Of Movimento),
                                   Lotes As IQueryable(Of View_Movimento_Prod_Serv_Lote), Series As IQueryable(Of View_Movimento_Prod_Serv_Serie),
                                   Ordem_Filial As Integer, Ordem_Prod_Serv As Integer, Ordem_Tamanho As Integer, Ordem_Cor As Integer,
@@ -43,7 +46,7 @@ Partial Public Module Funcoes_Util_Dados
                                (Ordem_Filial = 0 OrElse M.Ordem_Filial = Ordem_Filial) AndAlso M.Ordem <> Ordem_Movimento_Desconsiderar AndAlso
                                (Ordem_Tamanho = 0 OrElse I.Ordem_Tamanho = Ordem_Tamanho) AndAlso (Ordem_Cor = 0 OrElse I.Ordem_Cor = Ordem_Cor) AndAlso
                                (Ordem_Edicao = 0 OrElse I.Ordem_Edicao = Ordem_Edicao)
-                         Select I.Ordem, Sinal = If(M.Entrada_Saida = Entrada, 1D, -1D), I.Quantidade
+                         Select I.Ordem, Sinal = If(M.Entrada_Saida = Entrada, 1D, -1D), Quantidade = I.Estoque_Efetivado
         If Ordem_Prod_Serv_Lote <> 0 Then
             Return If((From E In Efetivados Join L In Lotes On L.Ordem_Movimento_Prod_Serv Equals E.Ordem
                        Where L.Ordem_Prod_Serv_Lote = Ordem_Prod_Serv_Lote

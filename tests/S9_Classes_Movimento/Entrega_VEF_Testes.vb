@@ -66,4 +66,18 @@ Public Class Entrega_VEF_Testes
             End Sub)
     End Sub
 
+    ''' <summary>A future-delivery sale of P1 5 (stock 50) takes from the stock what was delivered of it: 48, then 45.</summary>
+    <Fact>
+    Public Sub Entrega_Parcial_Baixa_Do_Estoque_So_O_Entregue()
+        Dim Movimentos As New List(Of Movimento) From {New Movimento With {.Ordem = 1, .Entrada_Saida = "E"}, New Movimento With {.Ordem = 2, .Entrada_Saida = "S"}}
+        Dim Venda = New View_Movimento_Prod_Serv With {.Ordem = 2, .Ordem_Movimento = 2, .Ordem_Prod_Serv = 1, .Codigo = "P1", .Quantidade = 5D}
+        Dim Itens = {New View_Movimento_Prod_Serv With {.Ordem = 1, .Ordem_Movimento = 1, .Ordem_Prod_Serv = 1, .Quantidade = 50D, .Estoque_Efetivado = 50D}, Venda}
+        Dim Estoque = Function() Classe_ProdServ_Estoque.Saldo(Itens.AsQueryable(), Movimentos.AsQueryable(), 1, 0)
+
+        Classe_Movimento_Prod_Serv_VEF.Registrar("", {Venda}, Venda, 2D, True)
+        Assert.Equal(48D, Estoque())
+        Classe_Movimento_Prod_Serv_VEF.Registrar(Codigo(Situacao_VEF.Aberto), {Venda}, Venda, 3D, True)
+        Assert.Equal(45D, Estoque())
+    End Sub
+
 End Class

@@ -11,12 +11,12 @@ Public Class ProdServ_Estoque_Testes
             New Movimento With {.Ordem = 2, .Ordem_Filial = 1, .Entrada_Saida = "S"},
             New Movimento With {.Ordem = 3, .Ordem_Filial = 2, .Entrada_Saida = "E"}}
         Dim Itens As New List(Of View_Movimento_Prod_Serv) From {
-            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 9, .Quantidade = 10, .Estoque_Efetivado = 1},
-            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 2, .Ordem_Prod_Serv = 9, .Quantidade = 3, .Estoque_Efetivado = 1},
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 9, .Quantidade = 10, .Estoque_Efetivado = 10},
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 2, .Ordem_Prod_Serv = 9, .Quantidade = 3, .Estoque_Efetivado = 3},
             New View_Movimento_Prod_Serv With {.Ordem_Movimento = 2, .Ordem_Prod_Serv = 9, .Quantidade = 4, .Estoque_Efetivado = 0},
-            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 2, .Ordem_Prod_Serv = 9, .Quantidade = 5, .Estoque_Efetivado = 1, .Linha_Excluida = True},
-            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 8, .Quantidade = 6, .Estoque_Efetivado = 1},
-            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 3, .Ordem_Prod_Serv = 9, .Quantidade = 2, .Estoque_Efetivado = 1}}
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 2, .Ordem_Prod_Serv = 9, .Quantidade = 5, .Estoque_Efetivado = 5, .Linha_Excluida = True},
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 8, .Quantidade = 6, .Estoque_Efetivado = 6},
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 3, .Ordem_Prod_Serv = 9, .Quantidade = 2, .Estoque_Efetivado = 2}}
 
         Assert.Equal(7D, Classe_ProdServ_Estoque.Saldo(Itens.AsQueryable(), Movimentos.AsQueryable(), 9, 1))
         Assert.Equal(9D, Classe_ProdServ_Estoque.Saldo(Itens.AsQueryable(), Movimentos.AsQueryable(), 9, 0))
@@ -29,9 +29,9 @@ Public Class ProdServ_Estoque_Testes
             New Movimento With {.Ordem = 1, .Ordem_Filial = 1, .Entrada_Saida = "E"},
             New Movimento With {.Ordem = 2, .Ordem_Filial = 1, .Entrada_Saida = "S"}}
         Dim Itens As New List(Of View_Movimento_Prod_Serv) From {
-            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 1, .Quantidade = 2, .Estoque_Efetivado = 1},
-            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 2, .Quantidade = 2, .Estoque_Efetivado = 1},
-            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 2, .Ordem_Prod_Serv = 2, .Quantidade = 2, .Estoque_Efetivado = 1}}
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 1, .Quantidade = 2, .Estoque_Efetivado = 2},
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 2, .Quantidade = 2, .Estoque_Efetivado = 2},
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 2, .Ordem_Prod_Serv = 2, .Quantidade = 2, .Estoque_Efetivado = 2}}
         Dim Produtos As New List(Of Prod_Serv) From {New Prod_Serv With {.Ordem = 1}, New Prod_Serv With {.Ordem = 2}, New Prod_Serv With {.Ordem = 3}}
 
         Dim Com_Saldo = Classe_ProdServ_Estoque.Com_Estoque(Produtos.AsQueryable(), Itens.AsQueryable(), Movimentos.AsQueryable(), 1).Select(Function(P) P.Ordem).ToArray()

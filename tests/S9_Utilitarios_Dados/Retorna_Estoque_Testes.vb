@@ -11,9 +11,9 @@ Public Class Retorna_Estoque_Testes
             New Movimento With {.Ordem = 2, .Ordem_Filial = 1, .Entrada_Saida = "S"},
             New Movimento With {.Ordem = 3, .Ordem_Filial = 1, .Entrada_Saida = "S"}}
         Dim Itens As New List(Of View_Movimento_Prod_Serv) From {
-            New View_Movimento_Prod_Serv With {.Ordem = 10, .Ordem_Movimento = 1, .Ordem_Prod_Serv = 9, .Ordem_Cor = 1, .Ordem_Tamanho = 2, .Quantidade = 10, .Estoque_Efetivado = 1},
-            New View_Movimento_Prod_Serv With {.Ordem = 11, .Ordem_Movimento = 1, .Ordem_Prod_Serv = 9, .Ordem_Cor = 5, .Ordem_Tamanho = 2, .Quantidade = 4, .Estoque_Efetivado = 1},
-            New View_Movimento_Prod_Serv With {.Ordem = 12, .Ordem_Movimento = 2, .Ordem_Prod_Serv = 9, .Ordem_Cor = 1, .Ordem_Tamanho = 2, .Quantidade = 3, .Estoque_Efetivado = 1},
+            New View_Movimento_Prod_Serv With {.Ordem = 10, .Ordem_Movimento = 1, .Ordem_Prod_Serv = 9, .Ordem_Cor = 1, .Ordem_Tamanho = 2, .Quantidade = 10, .Estoque_Efetivado = 10},
+            New View_Movimento_Prod_Serv With {.Ordem = 11, .Ordem_Movimento = 1, .Ordem_Prod_Serv = 9, .Ordem_Cor = 5, .Ordem_Tamanho = 2, .Quantidade = 4, .Estoque_Efetivado = 4},
+            New View_Movimento_Prod_Serv With {.Ordem = 12, .Ordem_Movimento = 2, .Ordem_Prod_Serv = 9, .Ordem_Cor = 1, .Ordem_Tamanho = 2, .Quantidade = 3, .Estoque_Efetivado = 3},
             New View_Movimento_Prod_Serv With {.Ordem = 13, .Ordem_Movimento = 3, .Ordem_Prod_Serv = 9, .Ordem_Cor = 1, .Ordem_Tamanho = 2, .Quantidade = 1, .Estoque_Efetivado = 1}}
         Dim Lotes As New List(Of View_Movimento_Prod_Serv_Lote) From {
             New View_Movimento_Prod_Serv_Lote With {.Ordem_Movimento_Prod_Serv = 10, .Ordem_Prod_Serv_Lote = 7, .Quantidade_Itens = 6},

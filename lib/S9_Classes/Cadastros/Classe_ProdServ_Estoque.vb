@@ -3,7 +3,7 @@ Imports S9_Classe_Dados
 
 ''' <summary>
 ''' The stock of a product. No table holds stock quantities: a product's stock in a branch is what the movements of that
-''' branch whose stock was effected (the items' Estoque_Efetivado) brought in (entries, Entrada_Saida "E") less what they
+''' branch whose stock was effected (the items' Estoque_Efetivado, the quantity effected of each) brought in (entries, Entrada_Saida "E") less what they
 ''' took out (exits, "S").
 ''' </summary>
 Public Class Classe_ProdServ_Estoque
@@ -41,7 +41,7 @@ Public Class Classe_ProdServ_Estoque
                                            Join M In Movimentos On I.Ordem_Movimento Equals M.Ordem
                                            Where I.Ordem_Prod_Serv = P.Ordem AndAlso I.Estoque_Efetivado <> 0 AndAlso Not I.Linha_Excluida AndAlso
                                                  (Ordem_Filial = 0 OrElse M.Ordem_Filial = Ordem_Filial)
-                                           Select CType(If(M.Entrada_Saida = Entrada, I.Quantidade, -I.Quantidade), Decimal?)).Sum() > 0D)
+                                           Select CType(If(M.Entrada_Saida = Entrada, I.Estoque_Efetivado, -I.Estoque_Efetivado), Decimal?)).Sum() > 0D)
     End Function
 
 End Class
