@@ -17,8 +17,12 @@ Public Class Classe_Configuracoes_Gerais_Ordem_Servico
     Public ReadOnly Property Controlador_Situacoes As New Classe_Configuracoes_Gerais_Ordem_Servico_Situacoes
     Public ReadOnly Property Controlador_Tipos As New Classe_Configuracoes_Gerais_Ordem_Servico_Tipos
 
-    ''' <summary>Writes the names of the details.</summary>
+    ''' <summary>Writes the names of the details; a blank one is refused under its name (Campo_Obrigatorio_Branco "Detalhe 1" ... "Detalhe 8").</summary>
     Public Overrides Sub Gravar_Linha()
+        Dim Nomes = {NOME_DETALHE1, NOME_DETALHE2, NOME_DETALHE3, NOME_DETALHE4, NOME_DETALHE5, NOME_DETALHE6, NOME_DETALHE7, NOME_DETALHE8}
+        For I = 0 To Nomes.Length - 1
+            If String.IsNullOrWhiteSpace(Nomes(I)) Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Detalhe " & (I + 1))
+        Next
         Gravar_Lista_Sync()
     End Sub
 
