@@ -214,6 +214,7 @@ Partial Public Class ConsignmentItemsControl
         ' Changing the entry mode drops any item being entered. Skipped while there is no parent
         ' screen.
         If Tela_Pai Is Nothing = False Then
+            Tela_Pai.Controlador.Tipo_Lancamento = CType(Informar_Teclado_Leitor.SelectedIndex, enumTipo_Lancamento)
             B_Cancelar_Teclado_Click()
         End If
     End Sub

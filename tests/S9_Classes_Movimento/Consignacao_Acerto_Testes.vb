@@ -37,4 +37,20 @@ Public Class Consignacao_Acerto_Testes
         Assert.Equal(5D, Classe_Consignacao.Saldo_Consignado(Movimentos.Select(Function(M) (Classe_Consignacoes_Relatorios.Tipo_Movimento(Saida, M.Item1, M.Item2), M.Item3))))
     End Sub
 
+    ''' <summary>The reader mode chosen in "Estou informando" ("Devolução / Venda") sends each read to the returned column.</summary>
+    <Fact>
+    Public Sub Modo_Escolhido_Na_Lista_Do_Leitor_Devolve_O_Lido()
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Acerto As New Classe_Consignacao(Enumerador.Tipos_Operacao.Saida)
+                Dim Item As New Consignacao_AcertoDetalhe With {.Ordem_Prod_Serv = 1, .Prod_Serv_Codigo = "P1", .Quantidade_Saldo = 3}
+                Acerto.Lista.Add(Item)
+                Acerto.Tipo_Lancamento_Leitor = CInt(Acerto.Tipos_Lancamento_Leitor.Single(Function(T) T.Nome = "Devolução / Venda").Codigo)
+                Acerto.Prod_Serv_Lancamento = New S9_Utilitarios_Dados.Funcoes_Util_Dados.Retorno_Encontra_Produto With {.Ordem = 1}
+                Acerto.Localiza_Prod_Serv_Lancamento("", "")
+                Acerto.Alterar_Quantidades_Saldos_Leitor()
+                Assert.Equal({1D, 0D}, {Item.Quantidade_Devolvida, Item.Quantidade_Efetivada})
+            End Sub)
+    End Sub
+
 End Class

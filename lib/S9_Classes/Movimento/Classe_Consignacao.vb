@@ -23,12 +23,12 @@ Public Class Classe_Consignacao
     ''' <summary>The reader modes: the column each read goes to, then the column the goods not read go to.</summary>
     Public Enum Leitura
         Nenhuma = 0
-        Devolucao_Saldo = 1
-        Devolucao_Venda = 2
-        Venda_Devolucao = 3
-        Venda_Saldo = 4
-        Saldo_Venda = 5
-        Saldo_Devolucao = 6
+        <Enumerador(1, "Devolução / Saldo")> Devolucao_Saldo = 1
+        <Enumerador(2, "Devolução / Venda")> Devolucao_Venda = 2
+        <Enumerador(3, "Venda / Devolução")> Venda_Devolucao = 3
+        <Enumerador(4, "Venda / Saldo")> Venda_Saldo = 4
+        <Enumerador(5, "Saldo / Venda")> Saldo_Venda = 5
+        <Enumerador(6, "Saldo / Devolução")> Saldo_Devolucao = 6
     End Enum
 
     Private _Lista As New ObservableCollection(Of Consignacao_AcertoDetalhe)
@@ -120,6 +120,9 @@ Public Class Classe_Consignacao
             SetProperty(_Tipo_Lancamento, value)
         End Set
     End Property
+
+    ''' <summary>The reader modes the items screen offers (Tipo_Lancamento_Leitor takes the code of the one chosen).</summary>
+    Public ReadOnly Property Tipos_Lancamento_Leitor As Lista_Combo = Ex_Enumeradores.Listar(Of Leitura)(Nothing, Function(E) CInt(E.Codigo) <> Leitura.Nenhuma)
 
     ''' <summary>The reader mode chosen (Leitura; 0: none).</summary>
     Public Property Tipo_Lancamento_Leitor As Integer
