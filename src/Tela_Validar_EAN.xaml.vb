@@ -138,7 +138,7 @@ Public Class ValidateEanScreen
                     Tela_ProdServ.Menu_Opcoes_Clientes.Visibility = Visibility.Collapsed
                     ' Editing starts only after Loaded, when the editor's controls exist. It is
                     ' keyed by the item's Ordem and Codigo.
-                    Tela_ProdServ.Editar(Item.Ordem, False, Item.Codigo)
+                    Tela_ProdServ.Editar(Item.Ordem, False, Item.Codigo, True)
 
                 End Sub
 
