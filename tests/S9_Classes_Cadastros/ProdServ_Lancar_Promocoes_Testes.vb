@@ -20,4 +20,10 @@ Public Class ProdServ_Lancar_Promocoes_Testes
         Classe_ProdServ_Lancar_Promocoes.Validar(Filtro)
     End Sub
 
+    <Fact>
+    Public Sub Venda_toma_a_promocao_lancada_por_ultimo()
+        Dim Lidas = Consultas_Traduzidas_Testes.Comandos(Sub() Call New Classe_ProdServ().Buscar_Preco(5, 1, True))
+        Assert.Matches("ORDER BY \[\w+\]\.\[Ordem\] DESC", Assert.Single(Lidas, Function(C) C.Contains("[Prod_Serv_Promocao]")))
+    End Sub
+
 End Class

@@ -755,8 +755,8 @@ Public Class Classe_ProdServ
 #Region "Preco"
     ''' <summary>
     ''' Finds the product's price in the price table into Controlador_Precos.Preco_Buscado: with Considerar_Promocao, the
-    ''' price of a promotion of the table in the current branch running today wins. Exigir_Preco: a product without a
-    ''' price in the table is refused.
+    ''' price of a promotion of the table in the current branch running today wins (of several, the one launched last).
+    ''' Exigir_Preco: a product without a price in the table is refused.
     ''' </summary>
     Public Sub Buscar_Preco(Ordem_Prod_Serv As Integer, Ordem_Tabela_Preco As Integer, Optional Considerar_Promocao As Boolean = False, Optional Exigir_Preco As Boolean = False)
         Dim Preco As Decimal? = Nothing
@@ -766,7 +766,7 @@ Public Class Classe_ProdServ
                 Dim Hoje = Date.Today
                 Preco = Contexto.Set(Of Prod_Serv_Promocao)().Where(Function(P) P.Ordem_Prod_Serv = Ordem_Prod_Serv AndAlso P.Ordem_Tabela_Preco = Ordem_Tabela_Preco AndAlso P.Ordem_Filial = Filial AndAlso
                                                                          (P.Data_Inicial Is Nothing OrElse P.Data_Inicial <= Hoje) AndAlso (P.Data_Final Is Nothing OrElse P.Data_Final >= Hoje)).
-                                                                Select(Function(P) CType(P.Preco, Decimal?)).FirstOrDefault()
+                                                                OrderByDescending(Function(P) P.Ordem).Select(Function(P) CType(P.Preco, Decimal?)).FirstOrDefault()
             End If
             If Not Preco.HasValue Then
                 Preco = Contexto.Set(Of Prod_Serv_Precos)().Where(Function(P) P.Ordem_Prod_Serv = Ordem_Prod_Serv AndAlso P.Ordem_Tabela_Preco = Ordem_Tabela_Preco).
