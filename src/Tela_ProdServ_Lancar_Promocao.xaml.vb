@@ -299,6 +299,15 @@ Partial Public Class Tela_ProdServ_Lancar_Promocao
     ''' </summary>
     Public Sub Lancar_Promocoes()
 
+        ' A filter refused since Calcular (a date or the table cleared) is shown under its box by Calcular_Promocoes,
+        ' which refuses it before the spinner and before calculating anything; nothing is launched.
+        Try
+            Me.Controlador.Validar_Campos_Filtros()
+        Catch ex As Exception
+            Calcular_Promocoes()
+            Exit Sub
+        End Try
+
         ' The spinner is shown before the controller call. The Terminou_Lancar_Promocoes handler
         ' hides it and clears the field.
         Me._Espera_Circular = New S9_Funcoes.Espera_Circular
