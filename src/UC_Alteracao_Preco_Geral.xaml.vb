@@ -97,7 +97,14 @@ Public Class UC_Alteracao_Preco_Geral
 
         Tela_Pai.Insere_Espera_Circular()
 
-        Call Preparar_Dados()
+        ' A refusal goes under its table box: table 1 missing under the first, the same table twice under the second.
+        Try
+            Call Preparar_Dados()
+        Catch ex As Excecoes.Validacao.Campo_Obrigatorio_Branco
+            Combo_Tabela_Preco.Mensagem_Erro = ex.Message
+        Catch ex As Exception
+            Combo_Tabela_Preco2.Mensagem_Erro = ex.Message
+        End Try
 
         Tela_Pai.Remove_Espera_Circular(Nothing)
 
