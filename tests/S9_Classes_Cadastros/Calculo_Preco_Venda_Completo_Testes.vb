@@ -38,6 +38,14 @@ Public Class Calculo_Preco_Venda_Completo_Testes
     End Sub
 
     <Fact>
+    Public Sub Produto_sem_custo_fica_com_o_preco_da_tabela_sem_ser_marcado()
+        Dim Linha As New Linha_Calculo_Preco_Venda_Completo With {.Preco_Venda_Anterior = 20D}
+        Classe_Calculo_Preco_Venda_Completo.Calcular_Linha(Linha, Nothing, 100D, New Classe_Calculo_Preco_Venda_Completo_Filtro With {.Valor_Arredondar_Tabela_Preco = 0.1D})
+        Assert.Equal(20D, Linha.Preco_Venda_Atual)
+        Assert.False(Linha.Alterar)
+    End Sub
+
+    <Fact>
     Public Sub Ajuste_sem_tabela_de_destino_avisa_o_erro_sem_gravar()
         Dim Controlador As New Classe_Calculo_Preco_Venda_Completo
         Dim Resultado As Tuple(Of Long, Exception) = Nothing

@@ -187,7 +187,8 @@ Public Class Classe_Calculo_Preco_Venda_Completo
             Linha.Tipo_Ajuste = Linha_Calculo_Preco_Venda_Completo.Ajuste_Parcial
             Novo = (Linha.Preco_Venda_Anterior * Linha.Estoque_Anterior + Integral * Linha.Quantidade_Nota) / (Linha.Estoque_Anterior + Linha.Quantidade_Nota)
         End If
-        Linha.Preco_Venda_Atual = Math.Max(0D, Filtro.Arredondar(Novo))
+        ' A product with no cost has no new price to work out: it keeps the table's (and is not marked).
+        Linha.Preco_Venda_Atual = If(Linha.Preco_Custo_Atual = 0D, Linha.Preco_Venda_Anterior, Math.Max(0D, Filtro.Arredondar(Novo)))
     End Sub
 
     ''' <summary>The product's cost assistant worked out over the cost given as its purchase price (Nothing when it has none).</summary>
