@@ -779,13 +779,17 @@ Public Class PrintLayoutScreen
             ' The checker is paused so that values arriving from Pesquisa_Layout are not counted
             ' as user edits. _DC.Start in the callback takes the loaded state as the new baseline.
             _DC.Pausado = True
+            ' The kind and format of the layout read are shown without the checks of a change the user makes.
+            _Nao_Alterar = True
 
             _Controlador_Layout.Pesquisa_Layout(CInt(Valor_Localizar))
+            Controlador_Layout.Verifica_Visibilidade_Campos(Controlador_Layout.Linha.Tipo_Layout)
         Catch ex As Exception
             ' Tela_Carregada is set True only when the search threw. That path ends in Novo and a
             ' "Registro não encontrado." message instead of filling the grid.
             Tela_Carregada = True
         End Try
+        _Nao_Alterar = False
 
         If Not Tela_Carregada Then
             ' When the screen is not yet in the visual tree, the parent is asked to show the edit

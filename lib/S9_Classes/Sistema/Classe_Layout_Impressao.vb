@@ -205,6 +205,12 @@ Public Class Classe_Layout_Impressao
         End Get
     End Property
 
+    ''' <summary>The kinds of layout (Tipo_Layout holds the kind's code).</summary>
+    Public ReadOnly Property Lista_Tipos_Layout As Lista_Combo = Ex_Enumeradores.Listar(Of Enum_Tipos_Layout)(Nothing)
+
+    ''' <summary>The layout's formats (Formato_Layout): graphic, or dot-matrix ("M"), printed in the printer's font.</summary>
+    Public ReadOnly Property Lista_Formatos_Layout As New List(Of Enum_Combo) From {New Enum_Combo("G", "G", "Gráfico", Nothing), New Enum_Combo("M", "M", "Matricial", Nothing)}
+
     ''' <summary>The paper formats: labels print on label paper or a thermal printer, the others on sheets.</summary>
     Public ReadOnly Property Lista_Formatos_Folha As List(Of Enum_Combo)
         Get
