@@ -15,6 +15,25 @@ Public Class Cli_For_Faixa_Codigo_Testes
         Assert.Throws(Of Campo_Incorreto)(Sub() Classe_Cli_For.Verificar_Faixa(2000, 0, 1999))
     End Sub
 
+    ''' <summary>The settings refuse a reversed range under the name the screen marks, writing nothing; a good range is written.</summary>
+    <Fact>
+    Public Sub Faixa_Invertida_E_Recusada_Nas_Configuracoes()
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                                Dim Configuracao As New Classe_Cli_For_Configuracoes
+                                                                Configuracao.REVENDEDOR_FAIXA_CODIGO_DE = 300
+                                                                Configuracao.REVENDEDOR_FAIXA_CODIGO_ATE = 200
+                                                                Assert.Equal("Faixa Revendedor", Assert.Throws(Of Campo_Incorreto)(Sub() Configuracao.Gravar()).Nome_Campo)
+                                                            End Sub)
+        Assert.DoesNotContain(Servidor.Comandos, Function(C) C.StartsWith("INSERT") OrElse C.StartsWith("UPDATE"))
+        Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                            Dim Configuracao As New Classe_Cli_For_Configuracoes
+                                                            Configuracao.REVENDEDOR_FAIXA_CODIGO_DE = 200
+                                                            Configuracao.REVENDEDOR_FAIXA_CODIGO_ATE = 300
+                                                            Configuracao.Gravar()
+                                                        End Sub)
+        Assert.Contains(Servidor.Comandos, Function(C) C.StartsWith("INSERT [dbo].[Configuracoes_Filtros]"))
+    End Sub
+
     <Fact>
     Public Sub Codigo_Que_Nenhum_Cadastro_Tem_Fica_No_Novo_Cliente_Sem_Mensagem()
         Consultas_Traduzidas_Testes.Servidor(Sub()

@@ -25,9 +25,22 @@ Public Class Classe_Cli_For_Configuracoes
         Envia_Propriedade_Alterada("")
     End Sub
 
-    ''' <summary>Writes the settings.</summary>
+    ''' <summary>Writes the settings; a code range whose start is above its end is refused under its name, nothing written.</summary>
     Public Sub Gravar()
+        Verificar_Faixa("Faixa Cliente", CLIENTE_FAIXA_CODIGO_DE, CLIENTE_FAIXA_CODIGO_ATE)
+        Verificar_Faixa("Faixa Fornecedor", FORNECEDOR_FAIXA_CODIGO_DE, FORNECEDOR_FAIXA_CODIGO_ATE)
+        Verificar_Faixa("Faixa Revendedor", REVENDEDOR_FAIXA_CODIGO_DE, REVENDEDOR_FAIXA_CODIGO_ATE)
+        Verificar_Faixa("Faixa Comissionado", COMISSIONADO_FAIXA_CODIGO_DE, COMISSIONADO_FAIXA_CODIGO_ATE)
+        Verificar_Faixa("Faixa Funcionario", FUNCIONARIO_FAIXA_CODIGO_DE, FUNCIONARIO_FAIXA_CODIGO_ATE)
+        Verificar_Faixa("Faixa Outros", OUTROS_FAIXA_CODIGO_DE, OUTROS_FAIXA_CODIGO_ATE)
         Gravar_Lista_Sync()
+    End Sub
+
+    ''' <summary>Throws Campo_Incorreto (Nome) when both ends are given (0: no limit) and De is above Ate.</summary>
+    Private Shared Sub Verificar_Faixa(Nome As String, De As Long, Ate As Long)
+        If De > 0 AndAlso Ate > 0 AndAlso De > Ate Then
+            Throw New S9_Excecao.Excecoes.Validacao.Campo_Incorreto(Nome, "O código inicial da faixa (" & De & ") é maior que o final (" & Ate & ").")
+        End If
     End Sub
 
     Public Property OBRIGATORIO_BAIRRO As Boolean
