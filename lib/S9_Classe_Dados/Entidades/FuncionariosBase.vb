@@ -33,6 +33,13 @@ Public Class FuncionariosBase
         End Get
     End Property
 
+    ''' <summary>The name the list of employees added from groups shows the employee by: the nickname.</summary>
+    Public ReadOnly Property Nome_Curto As String
+        Get
+            Return Apelido
+        End Get
+    End Property
+
     Private _Apelido_Funcionario As String
     Public Property Apelido_Funcionario As String
         Get
