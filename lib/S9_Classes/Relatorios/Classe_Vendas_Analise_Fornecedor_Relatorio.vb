@@ -34,6 +34,8 @@ Public Class Classe_Vendas_Analise_Fornecedor_Relatorio
                 Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
                     _Controlador_Tabelas = Contexto.Set(Of Tabelas_Preco)().AsNoTracking().OrderBy(Function(T) T.Nome).ToList()
                 End Using
+                ' With no price table (a new database) a blank one is offered, so the report prints without one.
+                If _Controlador_Tabelas.Count = 0 Then _Controlador_Tabelas.Add(New Tabelas_Preco With {.Ordem = 0, .Nome = ""})
             End If
             Return _Controlador_Tabelas
         End Get
@@ -89,10 +91,10 @@ Public Class Classe_Vendas_Analise_Fornecedor_Relatorio
     Public Property Lista As New List(Of Linha_Analise_Fornecedor)
 
 
-    ''' <summary>The dates and the price table are required; the average cost only in Corporate editions.</summary>
+    ''' <summary>The dates and the price table (where there is one to choose) are required; the average cost only in Corporate editions.</summary>
     Public Sub Validar()
         Validar_Periodo()
-        If Ordem_Tabela = 0 Then Throw New Campo_Obrigatorio_Branco("Tabela", "O campo 'Tabela' deve ser preenchido.")
+        If Ordem_Tabela = 0 AndAlso Controlador_Tabelas.Any(Function(T) T.Ordem <> 0) Then Throw New Campo_Obrigatorio_Branco("Tabela", "O campo 'Tabela' deve ser preenchido.")
         If Medio_Momento_Venda AndAlso Not Ambiente.Seguranca.Habilita_Corporate Then Throw New Campo_Corporate("Preço Custo Médio", Ambiente.Sistema.Mensagem_Padrao_Para_Corporate)
     End Sub
 
