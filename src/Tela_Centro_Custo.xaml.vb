@@ -92,6 +92,8 @@ Public Class CostCenterScreen
     ''' resumes. Callers cannot await completion.
     ''' </summary>
     Public Async Sub Editar(Valor_Localizar As Object, Optional Volta_Primeira_Aba As Boolean = True, Optional Procura_Codigo As Object = 0, Optional Usar_Ordem As Boolean = False) Implements ITela_Edicao_Local.Editar
+        ' A record opened otherwise than by its code typed (the search, the side list) leaves no code searched.
+        If Procura_Codigo = 0 Then _Ultimo_Codigo = 0
         Await Task.Run(Sub()
                            If Me._Tela_Busca.Controlador.Acha1(Valor_Localizar:=Valor_Localizar,
                                                                 Usar_Ordem:=Usar_Ordem) = False Then
@@ -517,7 +519,6 @@ Public Class CostCenterScreen
 
             ' Usar_Ordem=True looks the record up by Ordem, the key the side list holds, rather
             ' than by the user-visible code.
-            _Ultimo_Codigo = 0
             Call Editar(CType(Busca_Lateral.SelectedItem, Centro_Custo).Ordem, False, 0, True)
 
 
