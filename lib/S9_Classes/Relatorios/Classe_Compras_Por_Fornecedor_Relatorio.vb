@@ -58,6 +58,7 @@ Public Class Classe_Compras_Por_Fornecedor_Relatorio
         Dim Erro As Exception = Nothing
         Try
             Dim Entrada = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada))
+            Dim Compra = Classe_Ultima_Compra_Relatorio.Tipos_Compra
             Dim Inicio = Data_Inicial.Value.Date, Fim = Data_Final.Value.Date.AddDays(1)
             Dim Filial = Chave_Filtro(Detalhe_Filial), Fornecedor = Chave_Filtro(Detalhe_Fornecedor)
             Dim Classe = Chave_Filtro(Detalhe_Classe), Subclasse = Chave_Filtro(Detalhe_SubClasse), Grupo = Chave_Filtro(Detalhe_Grupo), Familia = Chave_Filtro(Detalhe_Familia)
@@ -71,7 +72,7 @@ Public Class Classe_Compras_Por_Fornecedor_Relatorio
                 Dim Itens = Contexto.Set(Of View_Movimento_Prod_Serv)()
                 Dim Compras = (From M In Contexto.Set(Of Movimento)().AsNoTracking()
                                Join C In Contexto.Set(Of Cli_For)() On M.Ordem_Cli_For Equals C.Ordem
-                               Where M.Entrada_Saida = Entrada AndAlso Not M.Apagado AndAlso
+                               Where M.Entrada_Saida = Entrada AndAlso Compra.Contains(M.Tipo_Operacao) AndAlso Not M.Apagado AndAlso
                                      M.Data >= Inicio AndAlso M.Data < Fim AndAlso
                                      (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso (Fornecedor = 0 OrElse M.Ordem_Cli_For = Fornecedor) AndAlso
                                      (Not Por_Produto OrElse Itens.Any(Function(I) I.Ordem_Movimento = M.Ordem AndAlso Not I.Linha_Excluida AndAlso

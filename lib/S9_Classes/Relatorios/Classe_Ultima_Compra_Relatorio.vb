@@ -61,6 +61,10 @@ Public Class Classe_Ultima_Compra_Relatorio
         End Select
     End Function
 
+    ''' <summary>The operation kinds of a purchase (Movimento.Tipo_Operacao): a purchase and a purchase of consigned goods; returns, transfers and adjustments are no purchase.</summary>
+    Public Shared ReadOnly Property Tipos_Compra As List(Of String) =
+        {Enumerador.Operacao_Entrada.Compra, Enumerador.Operacao_Entrada.Compra_Consignado}.Select(Function(T) CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(T))).ToList()
+
     ''' <summary>Checks the branch and reads the last purchases, away from the screen's thread.</summary>
     Public Function Pesquisar_Ultimas_Compras() As Task
         If Chave_Filtro(Detalhe_Filial) = 0 Then Throw New Campo_Obrigatorio_Branco("Filial", "O campo 'Filial' deve ser preenchido.")
@@ -69,13 +73,13 @@ Public Class Classe_Ultima_Compra_Relatorio
         Dim Fabricante = Chave_Filtro(Detalhe_Fabricante), P1 = Chave_Filtro(Detalhe_Pesquisa1), P2 = Chave_Filtro(Detalhe_Pesquisa2), P3 = Chave_Filtro(Detalhe_Pesquisa3)
         Dim Com_Inativos = Inativos, Tipo_Lista = Tipo
         Return Task.Run(Sub()
-                            Dim Entrada = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada))
+                            Dim Entrada = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Entrada)), Compra = Tipos_Compra
                             Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
                                 Dim Compras = (From I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking()
                                                Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
                                                Join F In Contexto.Set(Of Cli_For)() On M.Ordem_Cli_For Equals F.Ordem
                                                Join P In Contexto.Set(Of Prod_Serv)() On I.Ordem_Prod_Serv Equals P.Ordem
-                                               Where M.Entrada_Saida = Entrada AndAlso M.Ordem_Filial = Filial AndAlso Not M.Apagado AndAlso
+                                               Where M.Entrada_Saida = Entrada AndAlso Compra.Contains(M.Tipo_Operacao) AndAlso M.Ordem_Filial = Filial AndAlso Not M.Apagado AndAlso
                                                      Not I.Linha_Excluida AndAlso (Fornecedor = 0 OrElse M.Ordem_Cli_For = Fornecedor) AndAlso (Com_Inativos OrElse Not P.Inativo) AndAlso
                                                      (Classe = 0 OrElse P.Ordem_Classe = Classe) AndAlso (Subclasse = 0 OrElse P.Ordem_Subclasse = Subclasse) AndAlso
                                                      (Grupo = 0 OrElse P.Ordem_Grupo = Grupo) AndAlso (Familia = 0 OrElse P.Ordem_Familia = Familia) AndAlso
