@@ -151,7 +151,7 @@ Public Class TelaProcessosAcoplavel
         ' selects "Entrada".
         Atualizar_Pastas(False)
         Atualizar_Recentes(False)
-        Atualizar_Pesquisa(TextBox_Pesquisa.Text, True, "Entrada", False)
+        Atualizar_Pesquisa(TextBox_Pesquisa.Text, True, Classe_Mensagens.Nome_Pasta(Classe_Mensagens.Pastas_Basicas_Mensagem.Meu_E_mail), False)
 
         TreeView_Pastas.DataContext = Pastas
 
@@ -216,6 +216,10 @@ Public Class TelaProcessosAcoplavel
     Private Sub Monta_Estrutura_Pastas()
 
         Pastas.Clear()
+        ' The basic folders and "Minhas Pastas", as the messages' folders tree has them.
+        For Each Pasta In Classe_Mensagens.Estrutura(New List(Of Classe_Mensagens.Pasta_Gerenciador), New List(Of String)).Itens
+            Pastas.Add(Pasta)
+        Next
 
         _Lista_Estrutura = New List(Of S9_Classe_Dados.Funcionarios_Pastas_Mensagens)(
             From Pasta In Pastas
@@ -398,6 +402,9 @@ Public Class TelaProcessosAcoplavel
                     _Controlador_Mensagem.Pagina_Anterior()
                 Else
                     _Controlador_Mensagem.Buscar_Contagem_Nao_Lidas(_Controlador_Mensagem.Pasta_Atual)
+                    ' The user's messages of the folder with the text in the subject, each as this screen lists it.
+                    _Controlador_Mensagem.Pesquisar_Mensagens_Pasta_Selecionada(CInt(Ambiente.Usuario_Atual.Instancia.Ordem), _Controlador_Mensagem.Pasta_Atual, Texto_Buscar, False).Wait()
+                    _Controlador_Mensagem.Inicia_Lista_Nao_Editavel(_Controlador_Mensagem.Lista.Cast(Of View_Mensagens).Select(Function(Mensagem) Como_Listada(Mensagem)).ToList())
 
                     ' Initialises Lista when the search left it Nothing, because later code
                     ' such as Botao_Avanca_Pagina_Click reads Lista.Count.
@@ -411,7 +418,16 @@ Public Class TelaProcessosAcoplavel
                 End If
             End Sub)
 
+        ' As the recents do: the overlay leaves and the folder tree is enabled again.
+        Remove_Tela_Espera_Mensagens()
+
     End Sub
+
+    Private Shared Function Como_Listada(Mensagem As View_Mensagens) As Mensagens_Foto_RTF
+        Dim Listada As New Mensagens_Foto_RTF
+        Objetos.Transfere_Dados(Mensagem, Listada)
+        Return Listada
+    End Function
 
     Private Sub Remove_Tela_Espera_Mensagens()
 
@@ -871,7 +887,7 @@ Public Class TelaProcessosAcoplavel
         Grid_Conteudo.IsEnabled = True
         Grid_Espera.Children.Remove(_Manutencao_Pasta)
         Grid_Espera.Children.Remove(_Tela_Espera_Manutencao)
-        _Controlador_Mensagem.Pasta_Atual = "Entrada"
+        _Controlador_Mensagem.Pasta_Atual = Classe_Mensagens.Nome_Pasta(Classe_Mensagens.Pastas_Basicas_Mensagem.Meu_E_mail)
         Dim Item_Entrada As TreeViewItem =
             CType(TreeView_Pastas.ItemContainerGenerator.ContainerFromIndex(0), TreeViewItem)
         If Not Item_Entrada Is Nothing Then Item_Entrada.IsSelected = True
