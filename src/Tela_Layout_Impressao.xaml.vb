@@ -1159,7 +1159,7 @@ Public Class PrintLayoutScreen
         ' Both codes are read before the dialog opens because the answer arrives later, in
         ' Dialogo_Concluido.
         Dim Codigo_Novo As String = CStr(ComboBox_Tipo_Layout.SelectedItem.Codigo)
-        Dim Codigo_Anterior As String = CStr(UC_Impressao_Layout.ComboBox_Campos.SelectedItem)
+        Dim Codigo_Anterior As String = UC_Impressao_Layout.ComboBox_Campos.SelectedItem?.ToString
         Dim Dialogo As New S9_Funcoes.Dialogo(Me.Tela_Raiz, Me.Tela_em_Si, "Atenção", "Ao alterar o tipo de layout a grade de campos será reiniciada." & vbCrLf & "Deseja Continuar?", {"Sim", "Não"}, {"Estilo_Botao_Apagar", "Estilo_Botao_Busca"}, False, "Não")
         AddHandler Dialogo.Dialogo_Concluido,
             Sub(D, ev)
