@@ -97,4 +97,35 @@ Public Class ProdServ_Abas_Testes
         Assert.Equal("0", Gravado("Tipo_Calculo"))
     End Sub
 
+    ''' <summary>
+    ''' "Camiseta Lisa" 1001 and "Camiseta Grade" 2001 typed in the register with the kinds chosen in its Tipo box (a plain product,
+    ''' a grade product) pass the save's check with their codes, which the product search reads, and only 2001 passes the grade
+    ''' typing's check; "Bone" 5001 with the kind left as it comes is refused on "Tipo" (the save as a whole names WPF images).
+    ''' </summary>
+    <Fact>
+    Public Sub Tipo_Escolhido_No_Cadastro_E_Lido_Pela_Busca()
+        Dim Gravados As New List(Of Prod_Serv)
+        Dim Busca As Classe_ProdServ_Filtros = Nothing
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Cadastro As New Classe_ProdServ
+                For Each Digitado In {(Codigo:="1001", Nome:="Camiseta Lisa", Tipo:="Produto"), (Codigo:="2001", Nome:="Camiseta Grade", Tipo:="Produto com grade"), (Codigo:="5001", Nome:="Bone", Tipo:=CStr(Nothing))}
+                    Cadastro.Nova_Linha()
+                    Cadastro.Linha.Codigo = Digitado.Codigo
+                    Cadastro.Linha.Nome = Digitado.Nome
+                    If Digitado.Tipo Is Nothing Then
+                        Assert.Equal("Tipo", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Cadastro.Validar()).Nome_Campo)
+                    Else
+                        Campos_Ligados_Testes.Escolher(Cadastro, Classe_ProdServ_Tipo.Lista, "UC_ProdServ_Cadastrais", "Tipo", Digitado.Tipo)
+                        Cadastro.Validar()
+                        Gravados.Add(Cadastro.Linha)
+                    End If
+                Next
+                Busca = New Classe_ProdServ_Filtros(False)
+            End Sub)
+        Assert.Equal({"1001", "2001"}, Classe_ProdServ.Filtrar(Gravados.AsQueryable(), "", Busca).Select(Function(P) P.Codigo).OrderBy(Function(C) C))
+        Dim Grade = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Tipos_Prod_Serv._Produto))
+        Assert.Equal({"2001"}, Gravados.Where(Function(P) P.Tipo = Grade).Select(Function(P) P.Codigo))
+    End Sub
+
 End Class

@@ -614,13 +614,14 @@ Public Class Classe_ProdServ
     End Function
 
     ''' <summary>
-    ''' Raises Campo_Obrigatorio_Branco, under the name the register marks, for the first field the item lacks: the code and
-    ''' the name, and in the Corporate edition (where the register offers the taxes of a new item) those the settings
+    ''' Raises Campo_Obrigatorio_Branco, under the name the register marks, for the first field the item lacks: the code,
+    ''' the name and the kind, and in the Corporate edition (where the register offers the taxes of a new item) those the settings
     ''' require (OBRIGA_*): the tax classes of exit and entry, a product's NCM and a service's NBS.
     ''' </summary>
     Public Sub Validar()
         If String.IsNullOrWhiteSpace(Linha.Codigo) Then Throw New Campo_Obrigatorio_Branco("Codigo")
         If String.IsNullOrWhiteSpace(Linha.Nome) Then Throw New Campo_Obrigatorio_Branco("Nome")
+        If String.IsNullOrWhiteSpace(Linha.Tipo) Then Throw New Campo_Obrigatorio_Branco("Tipo")
         If Not Ambiente.Seguranca.Habilita_Corporate Then Exit Sub
         Dim C = Configuracao, Servico = Linha.Tipo = "V"
         If C.OBRIGA_CLASSE_IMPOSTO_SAIDA AndAlso Linha.Ordem_Classe_Imposto_Saida = 0 Then Throw New Campo_Obrigatorio_Branco("Classe de Impostos de Saída")
