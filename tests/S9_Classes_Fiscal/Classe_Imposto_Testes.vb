@@ -95,6 +95,38 @@ Public Class Classe_Imposto_Testes
         Assert.Equal(8.1D, Simulador.Valor_ICMS)
     End Sub
 
+    ''' <summary>
+    ''' Operation 3 of class 1 in SP (CST 00, calcula on, 18 %) and then in RJ (CST 20, 12 %, the base reduced to 70 %), PIS 1,65 %
+    ''' and COFINS 7,6 %, typed where the ICMS and PIS/COFINS pages bind them: each is written with its rates, flag and reduction.
+    ''' </summary>
+    <Fact>
+    Public Sub Aliquotas_Digitadas_Nas_Paginas_De_Impostos_Sao_Gravadas()
+        Dim ICMS = Function(Caixa As String, Atributo As String) Campos_Ligados_Testes.Caminho("UC_Classes_Impostos_Imposto_ICMS", Caixa, Atributo)
+        Dim PIS_COFINS = Function(Caixa As String) Campos_Ligados_Testes.Caminho("UC_Classes_Impostos_Imposto_PIS_COFINS", Caixa, "Valor")
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Classe = New With {.Controlador_Operacoes = New Classe_Classe_Imposto_Operacao}
+                Dim Operacoes = Classe.Controlador_Operacoes
+                For Each Digitado In {(UF:="SP", CST:="00", Percentual:=18D, Reduzida_Para:=0D), (UF:="RJ", CST:="20", Percentual:=12D, Reduzida_Para:=70D)}
+                    Operacoes.Nova_Linha(1)
+                    Operacoes.Linha.Ordem_Operacao = 3
+                    Operacoes.Linha.Ordem_CFOP_Prod_NF = 12
+                    Operacoes.Linha.Estados = Digitado.UF
+                    Operacoes.Linha.ICMS_CST_CSOSN = Digitado.CST
+                    Operacoes.Linha.PIS_COFINS_CST = "01"
+                    Campos_Ligados_Testes.Escrever(Operacoes, ICMS("Calcula_ICMS_Normal", "IsChecked"), True)
+                    Campos_Ligados_Testes.Escrever(Operacoes, ICMS("Perc_ICMS_Normal", "Valor"), Digitado.Percentual)
+                    Campos_Ligados_Testes.Escrever(Operacoes, ICMS("Valor_Base_Normal_Reduzida_Para", "Valor"), Digitado.Reduzida_Para)
+                    Campos_Ligados_Testes.Escrever(Classe, PIS_COFINS("Percentual_Norm"), 1.65D)
+                    Campos_Ligados_Testes.Escrever(Classe, PIS_COFINS("Percentual_Norm_COFINS"), 7.6D)
+                    Operacoes.Gravar_Linha()
+                Next
+            End Sub)
+        Dim Gravadas = Servidor.Valores.Where(Function(V) V.ContainsKey("ICMS_Percentual_Norm")).ToList()
+        Assert.Equal({"SP", "RJ"}, Gravadas.Select(Function(V) CStr(V("Estados"))))
+        Assert.Equal({1D, 18D, 0D, 1.65D, 7.6D, 1D, 12D, 30D, 1.65D, 7.6D}, Gravadas.SelectMany(Function(V) {"ICMS_Calcula_Norm", "ICMS_Percentual_Norm", "ICMS_Norm_Percentual_Base_Reduzida", "PIS_Percentual_Norm", "COFINS_Percentual_Norm"}.Select(Function(C) CDec(V(C)))))
+    End Sub
+
     <Fact>
     Public Sub Proximo_Codigo_Segue_O_Maior_Numerico()
         Assert.Equal(8, Classe_Classe_Imposto.Proximo_Codigo_Livre({"1", "7", "x", " 3", Nothing}))

@@ -177,6 +177,16 @@ Public Class View_Classe_Imposto_Operacao
         End Set
     End Property
 
+    Private _Cod_Situacao_Carga_Media_ICMS As Integer
+    Public Property Cod_Situacao_Carga_Media_ICMS As Integer
+        Get
+            Return _Cod_Situacao_Carga_Media_ICMS
+        End Get
+        Set(value As Integer)
+            SetProperty(_Cod_Situacao_Carga_Media_ICMS, value)
+        End Set
+    End Property
+
     Private _ICMS_Norm_Modalidade_BC As Integer
     Public Property ICMS_Norm_Modalidade_BC As Integer
         Get
@@ -203,7 +213,18 @@ Public Class View_Classe_Imposto_Operacao
             Return _ICMS_Norm_Percentual_Base_Reduzida
         End Get
         Set(value As Decimal)
-            SetProperty(_ICMS_Norm_Percentual_Base_Reduzida, value)
+            If SetProperty(_ICMS_Norm_Percentual_Base_Reduzida, value) Then Envia_Propriedade_Alterada("ICMS_Norm_Percentual_Base_Reduzida_Para")
+        End Set
+    End Property
+
+    ''' <summary>The same reduction told as the part of the value the base keeps ("Base Reduzida para"): 100 less it, 0 with none.</summary>
+    <NotMapped>
+    Public Property ICMS_Norm_Percentual_Base_Reduzida_Para As Decimal
+        Get
+            Return If(_ICMS_Norm_Percentual_Base_Reduzida = 0, 0D, 100D - _ICMS_Norm_Percentual_Base_Reduzida)
+        End Get
+        Set(value As Decimal)
+            ICMS_Norm_Percentual_Base_Reduzida = If(value = 0, 0D, 100D - value)
         End Set
     End Property
 

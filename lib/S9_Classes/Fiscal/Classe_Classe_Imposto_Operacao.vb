@@ -96,6 +96,17 @@ Public Class Classe_Classe_Imposto_Operacao
         Return Classe_Fonte_Dados_Basica(Of Fonte_Dados_ICMS).Instancia.Lista.Where(Function(F) Lista.Contains(F.Codigo))
     End Function
 
+    ''' <summary>A choice of the ICMS page's load list (Cod_Situacao_Carga_Media_ICMS, a Situacao_Carga_Media_ICMS) and its name.</summary>
+    Public Class Situacao_Carga_Media
+        Public Property Cod_Situacao_Carga_Media_ICMS As Integer
+        Public Property Nom_Situacao_Carga_Media_ICMS As String
+    End Class
+
+    ''' <summary>The ICMS page's load list: the average and the net load.</summary>
+    Public ReadOnly Property Carga_Media_VIEW_ICMS As New Fonte_Combo(Of Situacao_Carga_Media)(
+        {New Situacao_Carga_Media With {.Cod_Situacao_Carga_Media_ICMS = Situacao_Carga_Media_ICMS.Carga_Media, .Nom_Situacao_Carga_Media_ICMS = "Carga Média"},
+         New Situacao_Carga_Media With {.Cod_Situacao_Carga_Media_ICMS = Situacao_Carga_Media_ICMS.Carga_Liquida, .Nom_Situacao_Carga_Media_ICMS = "Carga Líquida"}})
+
     ''' <summary>The PIS/COFINS pages' CST list (of products and of services).</summary>
     Public ReadOnly Property Controlador_Combo_View_CST_PIS_COFINS As New Fonte_Combo(Of Fonte_Dados_PIS_COFINS)(Classe_Fonte_Dados_Basica(Of Fonte_Dados_PIS_COFINS).Instancia.Lista)
 #End Region
