@@ -297,7 +297,7 @@ Public Class NFe_Testes
                                                       New Prod_Serv With {.Ordem = 9, .Codigo = "S1", .Nome = "Conserto", .Tipo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Tipos_Prod_Serv.Servico))}}
     ''' <summary>The classes' operations in SP: 001 gives P1 5102 (ICMS 00 at 18 %) and P2 5405; 003 gives P1 1202.</summary>
     Private Shared ReadOnly Classes As View_Classe_Imposto_Operacao() = {
-        New View_Classe_Imposto_Operacao With {.Ordem_Classe_Imposto = 1, .Ordem_Operacao = 1, .Estados = "SP", .Ordem_CFOP_Prod_NF = 11, .ICMS_CST_CSOSN = "00", .ICMS_Percentual_Norm = 18D},
+        New View_Classe_Imposto_Operacao With {.Ordem_Classe_Imposto = 1, .Ordem_Operacao = 1, .Estados = "SP", .Ordem_CFOP_Prod_NF = 11, .ICMS_CST_CSOSN = "00", .ICMS_Calcula_Norm = 1, .ICMS_Percentual_Norm = 18D},
         New View_Classe_Imposto_Operacao With {.Ordem_Classe_Imposto = 2, .Ordem_Operacao = 1, .Estados = "SP", .Ordem_CFOP_Prod_NF = 12},
         New View_Classe_Imposto_Operacao With {.Ordem_Classe_Imposto = 3, .Ordem_Operacao = 3, .Estados = "SP", .Ordem_CFOP_Prod_NF = 14}}
     ''' <summary>The operations 001 sale (its own CFOP 5101), 005 quote and 003 return of sale.</summary>
@@ -407,6 +407,48 @@ Public Class NFe_Testes
                 Venda.Edita_Prod_Serv(Item)
             End Sub, Linhas)
         Assert.Equal({40D, 7.2D, 10D}, {Item.Linha_Banco_Dados.ICMS_Normal_Base, Item.Linha_Banco_Dados.ICMS_Normal_Valor, Item.Linha_Banco_Dados.Frete_Valor})
+    End Sub
+
+    ''' <summary>
+    ''' P3 (origin 2, exit class 4) typed 2 x 50,00 on one sale controller for C1 (SP: 00 at 18 %, PIS 1,65 %, COFINS 7,6 %), C2
+    ''' (RJ: 20 at 12 %, base reduced by 30 %) and C3 (MG: a class that does not calculate the ICMS): the items take the product's
+    ''' origin and an ICMS of 18,00 on 100,00, of 8,40 on 70,00 and none; the notes show it with pRedBC 30 in RJ, PIS 1,65 and COFINS 7,60.
+    ''' </summary>
+    <Fact>
+    Public Sub Venda_Leva_A_Reducao_E_O_Calculo_Da_Classe_E_A_Origem_Do_Produto()
+        Dim Estados = {(Ordem:=5, UF:="SP", CST:="00", Calcula:=1D, Percentual:=18D, Reducao:=0D), (Ordem:=6, UF:="RJ", CST:="20", Calcula:=1D, Percentual:=12D, Reducao:=30D), (Ordem:=7, UF:="MG", CST:="00", Calcula:=0D, Percentual:=18D, Reducao:=0D)}
+        Dim Classes = Estados.Select(Function(E) New View_Classe_Imposto_Operacao With {.Ordem_Classe_Imposto = 4, .Ordem_Operacao = 1, .Estados = E.UF, .Ordem_CFOP_Prod_NF = 11,
+            .ICMS_CST_CSOSN = E.CST, .ICMS_Calcula_Norm = E.Calcula, .ICMS_Percentual_Norm = E.Percentual, .ICMS_Norm_Percentual_Base_Reduzida = E.Reducao,
+            .PIS_COFINS_CST = "01", .PIS_Percentual_Norm = 1.65D, .COFINS_Percentual_Norm = 7.6D}).ToList()
+        Dim Linhas = Cadastros_Venda()
+        Linhas("Prod_Serv") = {New Prod_Serv With {.Ordem = 3, .Codigo = "P3", .Origem = 2, .Ordem_Classe_Imposto_Saida = 4}}
+        Linhas("View_Classe_Imposto_Operacao") = Classes
+        Dim Itens As New List(Of View_Movimento_Prod_Serv)
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                S9_Ambiente.Ambiente.Filial_Atual.Instancia = New Filiais With {.Ordem = 3, .UF = "SP"}
+                Dim Venda As New Classe_Movimento_Saida_Tela_Saida
+                For Each E In Estados
+                    Linhas("Cli_For") = {New Cli_For With {.Ordem = E.Ordem, .Estado = E.UF}}
+                    Venda.Nova_Linha()
+                    Venda.Controlador_Operacoes.Acha1_Movimento_Ordem(1)
+                    Venda.Inicia_Cli_For(E.Ordem)
+                    Venda.Controlador_Itens.Nova_Linha()
+                    Assert.True(Venda.Controlador_Itens.Linha.Acha_Produto("P3"))
+                    Venda.Controlador_Itens.Linha.Quantidade = 2D
+                    Venda.Controlador_Itens.Linha.Preco_Unitario = 50D
+                    Venda.Adiciona_Prod_Serv(True)
+                    Itens.Add(Venda.Controlador_Itens.Lista.Single().Linha_Banco_Dados)
+                Next
+            End Sub, Linhas)
+        Assert.Equal({2, 2, 2}, Itens.Select(Function(I) I.Origem_Mercadoria))
+        Assert.Equal({100D, 18D, 18D, 70D, 12D, 8.4D, 0D, 0D, 0D}, Itens.SelectMany(Function(I) {I.ICMS_Normal_Base, I.ICMS_Normal_Percentual, I.ICMS_Normal_Valor}))
+        Dim N As XNamespace = Namespace_NFe
+        Dim Notas = Enumerable.Range(0, 2).Select(Function(I) Montar_XML_NFe(New View_Movimento_Resumo_NFe With {.Modelo = "55", .Serie = "1", .Numero = 20 + I, .Tipo_Movimento = "S", .Data_Emissao = New Date(2026, 12, 1)},
+            "SP", "12345678000195", "Loja", "", Nothing, {Itens(I)}, "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, False, Function(Item) New Dados_Fiscais_Item With {.NCM = "96081000", .Classe_Imposto = Classes(I)})).ToList()
+        Assert.Equal({"1.65", "7.60"}, {"vPIS", "vCOFINS"}.Select(Function(V) Notas(0).Descendants(N + V).First().Value))
+        Dim ICMS20 = Notas(1).Descendants(N + "ICMS20").Single()
+        Assert.Equal({"2", "30.00", "70.00", "8.40"}, {"orig", "pRedBC", "vBC", "vICMS"}.Select(Function(V) ICMS20.Element(N + V).Value))
     End Sub
 
     ''' <summary>

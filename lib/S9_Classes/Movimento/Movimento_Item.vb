@@ -263,7 +263,7 @@ Public Class Movimento_Item
 
     ''' <summary>
     ''' Makes the product of the code (the product's or its complete grade code) the item's one,
-    ''' with its code, name and type (product or service); False when none has it.
+    ''' with its code, name, type (product or service) and origin; False when none has it.
     ''' </summary>
     Public Function Acha_Produto(Codigo As String) As Boolean
         If String.IsNullOrWhiteSpace(Codigo) Then Return False
@@ -274,6 +274,7 @@ Public Class Movimento_Item
             _Linha_Banco_Dados.Codigo = .Codigo
             _Linha_Banco_Dados.Nome = .Nome
             _Linha_Banco_Dados.Tipo = .Tipo
+            _Linha_Banco_Dados.Origem_Mercadoria = .Origem
         End With
         Envia_Propriedade_Alterada("Linha_Banco_Dados")
         Return True
@@ -516,8 +517,9 @@ Public Class Movimento_Item
     ''' <summary>
     ''' Gives the item the taxes its product's tax class has for the operation and the state
     ''' (Verifica_Classe_Imposto, which refuses when there are none): the note's CFOP of products and
-    ''' of services, the ICMS situation and rate and the IPI situation. A product's ICMS base is its total, and its value
-    ''' the base times the rate (the movement's freight and expenses join the bases as they are shared, Configurar_Impostos_Itens).
+    ''' of services, the ICMS situation and rate and the IPI situation. A product's ICMS base is its total reduced by the class's
+    ''' reduction, and its value the base times the rate (the movement's freight and expenses join the bases as they are shared,
+    ''' Configurar_Impostos_Itens); a class that does not calculate the ICMS gives neither base nor rate.
     ''' </summary>
     Public Sub Configura_Classe_Imposto(Estado As String, Operacao As Operacoes)
         Dim Classe = Verifica_Classe_Imposto(Estado, Operacao, False)
@@ -525,17 +527,21 @@ Public Class Movimento_Item
             .Ordem_CFOP_Prod_NF = Classe.Ordem_CFOP_Prod_NF
             .Ordem_CFOP_Serv_NF = Classe.Ordem_CFOP_Serv_NF
             .ICMS_CST_CSOSN = Classe.ICMS_CST_CSOSN
-            .ICMS_Normal_Percentual = Classe.ICMS_Percentual_Norm
+            .ICMS_Normal_Percentual = If(Classe.ICMS_Calcula_Norm <> 0, Classe.ICMS_Percentual_Norm, 0D)
+            _Parte_Base_ICMS = If(Classe.ICMS_Calcula_Norm <> 0, 1D - Classe.ICMS_Norm_Percentual_Base_Reduzida / 100D, 0D)
             .IPI_CST = Classe.IPI_CST
             If Not Classe_Movimento_Item.E_Servico(Me) Then Configura_ICMS_Normal(.Preco_Total_Com_Desconto)
         End With
     End Sub
 
-    ''' <summary>Gives the item the ICMS base given and its ICMS value: the base times the item's ICMS rate.</summary>
+    ''' <summary>The part of the value the item's ICMS base keeps (its class's reduction taken out; 0 when the class does not calculate it).</summary>
+    Private _Parte_Base_ICMS As Decimal = 1D
+
+    ''' <summary>Gives the item the ICMS base of the value given and its ICMS value: the base times the item's ICMS rate.</summary>
     Friend Sub Configura_ICMS_Normal(Base As Decimal)
         With _Linha_Banco_Dados
-            .ICMS_Normal_Base = Base
-            .ICMS_Normal_Valor = Math.Round(Base * .ICMS_Normal_Percentual / 100D, 2, MidpointRounding.AwayFromZero)
+            .ICMS_Normal_Base = Math.Round(Base * _Parte_Base_ICMS, 2, MidpointRounding.AwayFromZero)
+            .ICMS_Normal_Valor = Math.Round(.ICMS_Normal_Base * .ICMS_Normal_Percentual / 100D, 2, MidpointRounding.AwayFromZero)
         End With
     End Sub
 #End Region
