@@ -320,6 +320,7 @@ Public Class Tela_Configurar_Classes_Impostos
             Gravar_Log()
 
         Catch ex As Exception
+            e.Ocorreu_Erro = True
             Dim Dialogo = New Dialogo(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, B_Passo_Anterior, False, "", True, False)
             Dialogo.Name = "Dialogo_Tela_Classes_Impostos_Erro_Nao_Gravado_Geral"
 
