@@ -135,6 +135,7 @@ Public Class Tela_Movimento_Ordem_Servico_Lancamento
         End If
 
         Me.Controlador = New Classe_Saida_Tela_Ordem_Servico_Lancamento(Tipo_OS)
+        Me.Controlador.Nova_Linha()
 
         '' ABA GERAL
         _UC_Geral = Me.Slider_Menu.Retorna_UserControl(Of ServiceOrderEntryControl)()

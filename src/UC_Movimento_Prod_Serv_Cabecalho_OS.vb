@@ -184,6 +184,7 @@ Public Class UC_Movimento_Prod_Serv_Cabecalho_OS : Inherits UC_Movimento_Prod_Se
             End If
 
             Busca_ProdServ.Text = Entidade_Selecionada.Linha_Banco_Dados.Codigo
+            Localiza_Produto()
             Qtde.Focus()
             Controlador_Configuracoes_Prod_Serv_Cabecalho.Permite_Alterar_Desconto = Controlador_Movimento.Habilita_Desconto
             Busca_ProdServ.Focus()
@@ -224,11 +225,9 @@ Public Class UC_Movimento_Prod_Serv_Cabecalho_OS : Inherits UC_Movimento_Prod_Se
     End Sub
 
     Public Overrides Function Localiza_Produto() As Boolean
-        ' An empty Codigo or Codigo_Completo, or a search already running, clears both
-        ' messages and skips the base lookup.
-        If String.IsNullOrEmpty(Controlador_Movimento.Controlador_Itens.Linha.Linha_Banco_Dados.Codigo) _
-            Or String.IsNullOrEmpty(Controlador_Movimento.Controlador_Itens.Linha.Linha_Banco_Dados.Codigo_Completo) _
-            OrElse _Localizando Then
+        ' An empty code typed, or a search already running, clears both messages and skips
+        ' the base lookup.
+        If String.IsNullOrEmpty(Busca_ProdServ.Text) OrElse _Localizando Then
             Busca_ProdServ.Mensagem_Atencao = ""
             Busca_ProdServ.Mensagem_Erro = ""
             Return False

@@ -16,6 +16,16 @@ Public Class Ordem_Servico_Lancamento_Testes
         OS.Validar_Dados_Aba_Geral()
     End Sub
 
+    ''' <summary>A service or part typed with quantity and price but no product found is refused on "Produto".</summary>
+    <Fact>
+    Public Sub Item_Sem_Produto_E_Recusado()
+        Dim OS As New Classe_Saida_Tela_Ordem_Servico_Lancamento
+        Dim Item As New Movimento_Item_Saida With {.Quantidade = 1D, .Preco_Unitario = 50D}
+        Assert.Equal("Produto", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() OS.Validar_Item(Item)).Nome_Campo)
+        Item.Linha_Banco_Dados.Ordem_Prod_Serv = 4
+        OS.Validar_Item(Item)
+    End Sub
+
     ''' <summary>
     ''' The service order search (Tela_Movimento_Ordem_Servico_Buscas) lists the orders as the rows it selects
     ''' (Movimento_Ordem_Servico_Detalhe); a new order's data is saved under its movement's key, so the Ordem of the row
@@ -34,6 +44,26 @@ Public Class Ordem_Servico_Lancamento_Testes
         Assert.IsType(Of Collections.ObjectModel.ObservableCollection(Of S9_Classe_Dados.Movimento_Ordem_Servico_Detalhe))(Busca.Lista)
         Assert.Contains("[Movimento_Ordem_Servico_Detalhe]", Assert.Single(Servidor.Comandos, Function(C) C.Contains("[View_Movimento_Pesquisa]")))
         Assert.Equal(41, CInt(Servidor.Inserida("Movimento_Ordem_Servico")("Ordem")))
+    End Sub
+
+    ''' <summary>
+    ''' An order written takes its movement's number, by which the screens find it; the next order started (Novo) shows
+    ''' neither the customer nor the product of the last one.
+    ''' </summary>
+    <Fact>
+    Public Sub OS_Gravada_Recebe_O_Numero_E_A_Seguinte_Comeca_Sem_Cliente_E_Produto()
+        Dim OS As Classe_Saida_Tela_Ordem_Servico_Lancamento = Nothing
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                                OS = New Classe_Saida_Tela_Ordem_Servico_Lancamento
+                                                                OS.Nova_Linha()
+                                                                OS.Codigo_Cli_For = 1001
+                                                                OS.Nome_Cli_For = "Cliente Um"
+                                                                OS.Controlador_Movimento_Ordem_Servico.Codigo_Prod_Serv = "P1"
+                                                                OS.Gravar()
+                                                                OS.Nova_Linha()
+                                                            End Sub)
+        Assert.Equal("1", Servidor.Inserida("Movimento_Ordem_Servico")("Numero"))
+        Assert.Equal({"0", "", ""}, {CStr(OS.Codigo_Cli_For), OS.Nome_Cli_For, OS.Controlador_Movimento_Ordem_Servico.Codigo_Prod_Serv})
     End Sub
 
 End Class

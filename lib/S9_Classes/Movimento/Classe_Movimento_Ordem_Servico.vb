@@ -149,7 +149,7 @@ Public Class Classe_Movimento_Ordem_Servico
     End Sub
 
     ''' <summary>
-    ''' The order's row; the fields the screens bind through this controller (the details, the product's name) follow it
+    ''' The order's row; the fields the screens bind through this controller (the details, the product's name and code) follow it
     ''' when another row is read and when the row itself is changed.
     ''' </summary>
     Public Overrides Property Linha As Movimento_Ordem_Servico
@@ -160,6 +160,8 @@ Public Class Classe_Movimento_Ordem_Servico
             If MyBase.Linha IsNot Nothing Then RemoveHandler MyBase.Linha.PropertyChanged, AddressOf Linha_PropertyChanged
             MyBase.Linha = value
             If value IsNot Nothing Then AddHandler value.PropertyChanged, AddressOf Linha_PropertyChanged
+            _Codigo_Prod_Serv = ""
+            Envia_Propriedade_Alterada("Codigo_Prod_Serv")
             For i = 1 To 8
                 Envia_Propriedade_Alterada("Detalhe_" & i)
             Next
@@ -271,8 +273,7 @@ Public Class Classe_Movimento_Ordem_Servico
     ''' <summary>Reads the service order of the movement (a new one when it has none).</summary>
     Public Function Acha1_Movimento(Ordem_Movimento As Integer) As Boolean
         If Acha1(Function(O) O.Ordem_Movimento = Ordem_Movimento, Nothing, True) Then
-            _Codigo_Prod_Serv = ""
-            If Linha.Ordem_Prod_Serv.HasValue AndAlso Controlador_Prod_Serv.Acha1(Linha.Ordem_Prod_Serv.Value) Then _Codigo_Prod_Serv = Controlador_Prod_Serv.Linha.Codigo
+            If Linha.Ordem_Prod_Serv.HasValue AndAlso Controlador_Prod_Serv.Acha1(Linha.Ordem_Prod_Serv.Value) Then Codigo_Prod_Serv = Controlador_Prod_Serv.Linha.Codigo
             Mostrar_Funcionario_Entrega()
             Preencher_Valor_Credito_Gerado_Movimento()
             Return True

@@ -85,10 +85,12 @@ Public Class Classe_Saida_Tela_Ordem_Servico
         Movimento_Alterado = True
     End Sub
 
-    ''' <summary>A new service order: the movement and its order data.</summary>
+    ''' <summary>A new service order: the movement and its order data, with no customer shown.</summary>
     Public Overrides Sub Nova_Linha()
         MyBase.Nova_Linha()
         Controlador_Movimento_Ordem_Servico.Nova_Linha()
+        Codigo_Cli_For = 0
+        Nome_Cli_For = ""
     End Sub
 
     ''' <summary>Reads the movement with its items and its order data.</summary>
@@ -98,10 +100,11 @@ Public Class Classe_Saida_Tela_Ordem_Servico
         Return True
     End Function
 
-    ''' <summary>Writes the movement and then its order data, tied to it.</summary>
+    ''' <summary>Writes the movement and then its order data, tied to it; a new order is numbered by its movement's number.</summary>
     Public Overrides Sub Gravar_Linha()
         MyBase.Gravar_Linha()
         If Linha.Ordem <> 0 AndAlso Controlador_Movimento_Ordem_Servico.Linha IsNot Nothing Then
+            If String.IsNullOrEmpty(Controlador_Movimento_Ordem_Servico.Linha.Numero) Then Controlador_Movimento_Ordem_Servico.Linha.Numero = CStr(Linha.Sequencia)
             Controlador_Movimento_Ordem_Servico.Gravar_Linha(Linha.Ordem)
         End If
     End Sub
@@ -204,9 +207,27 @@ Public Class Classe_Saida_Tela_Ordem_Servico
         End Get
     End Property
 
-    Public Property Codigo_Cli_For As Long
+    Private _Codigo_Cli_For As Long
+    Private _Nome_Cli_For As String = ""
 
-    Public Property Nome_Cli_For As String = ""
+    ''' <summary>The customer's code and name, as the general tab shows them.</summary>
+    Public Property Codigo_Cli_For As Long
+        Get
+            Return _Codigo_Cli_For
+        End Get
+        Set(value As Long)
+            SetProperty(_Codigo_Cli_For, value)
+        End Set
+    End Property
+
+    Public Property Nome_Cli_For As String
+        Get
+            Return _Nome_Cli_For
+        End Get
+        Set(value As String)
+            SetProperty(_Nome_Cli_For, value)
+        End Set
+    End Property
 
     Private _Controlador_Configuracao_Geral As Classe_Configuracoes_Gerais_Ordem_Servico
 
@@ -380,8 +401,9 @@ Public Class Classe_Saida_Tela_Ordem_Servico
         End Get
     End Property
 
-    ''' <summary>Checks an item being entered in the order by the rules of the order's items.</summary>
+    ''' <summary>Checks an item being entered in the order: its product, then the rules of the order's items.</summary>
     Public Sub Validar_Item(Item As Movimento_Item)
+        If If(Item.Linha_Banco_Dados.Ordem_Prod_Serv, 0) = 0 Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Produto")
         Controlador_Itens.Validar_Item(Item)
     End Sub
 
