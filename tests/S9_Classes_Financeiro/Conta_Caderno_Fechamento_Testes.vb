@@ -51,6 +51,29 @@ Public Class Conta_Caderno_Fechamento_Testes
                                                                {C.Situacao, C.Valor_Pago.ToString()}))
     End Sub
 
+    ''' <summary>
+    ''' A close that makes the receivable and the exit movement joins them as a movement's accounts are joined (the
+    ''' movement's Ordem_Financeiro heads them, Ordem_Pai), and the movement takes the branch's next number.
+    ''' </summary>
+    <Fact>
+    Public Sub Saida_Do_Fechamento_E_Ligada_A_Sua_Conta_E_Numerada()
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {
+            {"View_Financeiro_Contas_Busca_Conta_Caderno", {New View_Financeiro_Contas_Busca_Conta_Caderno With {
+                .Ordem = 1, .Ordem_Cli_For = 7, .Ordem_Filial = 3, .Tipo_Operacao = "S", .Valor_Base = 25D, .Data_Emissao = New Date(2026, 6, 5),
+                .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)}}}}
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                                Dim Fechamento As New Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2 With {
+                                                                    .Data_Compras_De = New Date(2026, 6, 1), .Data_Compras_Ate = New Date(2026, 6, 30), .Data_Type_Fechamento = 2,
+                                                                    .Gerar_Receber = True, .Gerar_Saida = True}
+                                                                Fechamento.Fechar_Contas()
+                                                            End Sub, Linhas)
+        Dim Conta = CInt(Servidor.Inserida("Financeiro_Contas")("Ordem"))
+        Dim Movimento = Servidor.Inserida("Movimento")
+        Assert.Equal({Conta, 1}, {CInt(Movimento("Ordem_Financeiro")), CInt(Movimento("Sequencia"))})
+        Dim Ligacao = Servidor.Comandos.FindIndex(Function(C) C.StartsWith("UPDATE [dbo].[Financeiro_Contas]") AndAlso C.Contains("[Ordem_Pai]"))
+        Assert.Contains(CObj(Conta), Servidor.Valores(Ligacao).Values)
+    End Sub
+
     ''' <summary>The closing day gives the due date offered: the day typed, or the chosen customer's own, of the month after the period.</summary>
     <Fact>
     Public Sub Dia_De_Fechamento_Da_O_Vencimento_Das_Contas()

@@ -58,6 +58,29 @@ Public Class Conta_Caderno_Testes
         Assert.True(Controlador.Linha_Nova)
     End Sub
 
+    ''' <summary>
+    ''' The entries found show their customers (the list's customer column); one picked after Novo is written over itself
+    ''' alone, not with the new blank entry.
+    ''' </summary>
+    <Fact>
+    Public Sub Lancamento_Escolhido_Na_Busca_Mostra_O_Cliente_E_E_Gravado_Sem_O_Novo()
+        Dim Controlador As Classe_Financeiro_Conta_Caderno_v2 = Nothing
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {
+            {"View_Financeiro_Contas_Busca_Conta_Caderno", {New View_Financeiro_Contas_Busca_Conta_Caderno With {.Ordem = 2, .Ordem_Filial = 3, .Ordem_Cli_For = 7, .Data_Emissao = New Date(2026, 6, 1), .Valor_Base = 30D}}},
+            {"Cli_For", {New Cli_For With {.Ordem = 7, .Codigo = "1001", .Nome = "Cliente Um"}}}}
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                                Controlador = New Classe_Financeiro_Conta_Caderno_v2()
+                                                                Controlador.Nova_Linha()
+                                                                Controlador.Pesquisar()
+                                                                Controlador.Linha = Controlador.Lista(0)
+                                                                Controlador.Linha.Valor_Base = 45D
+                                                                Controlador.Gravar_Linha()
+                                                            End Sub, Linhas)
+        Assert.Equal({"1001", "Cliente Um"}, {Controlador.Linha.Codigo_Cliente, Controlador.Linha.Nome_Cliente})
+        Assert.DoesNotContain(Servidor.Comandos, Function(C) C.StartsWith("INSERT"))
+        Assert.Contains(Servidor.Comandos, Function(C) C.StartsWith("UPDATE [dbo].[View_Financeiro_Contas_Busca_Conta_Caderno]"))
+    End Sub
+
     <Fact>
     Public Sub Busca_Do_Lancamento_Traz_Os_Do_Cliente_Escolhido_Os_Mais_Recentes_Primeiro()
         Dim Filtro As New Classe_Financeiro_Conta_Caderno_Filtro_v2 With {.Ordenar_Data_Decrescente = True}

@@ -286,16 +286,19 @@ Public Class Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2
     ''' <summary>
     ''' The exit movement of a customer's close (Fechamento) under the operation chosen (Ordem_Operacao, of kind Tipo), of
     ''' the close's value and with the entries' products and quantities (returns taken off) at their closed values as its
-    ''' items; not effected in stock (the goods left with the entries), with its search row as every movement's, and the
+    ''' items; not effected in stock (the goods left with the entries), numbered and with its search row as every movement's, and the
     ''' close's receivable (when written) as its financial part.
     ''' </summary>
     Private Sub Gravar_Saida(Contexto As S9DbContext, Fechamento As Financeiro_Contas, Ordem_Operacao As Integer, Tipo As String,
                              Lancamentos As IList(Of View_Financeiro_Contas_Busca_Conta_Caderno))
         Dim Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Tipos_Operacao.Saida))
         Dim Movimento As New Movimento With {.Ordem_Filial = Fechamento.Ordem_Filial, .Ordem_Cli_For = Fechamento.Ordem_Cli_For, .Ordem_Vendedor1 = Fechamento.Ordem_Vendedor1,
+                                             .Sequencia = Classe_Movimento.Proxima_Sequencia(Contexto.Set(Of Movimento)(), Fechamento.Ordem_Filial),
                                              .Data = Fechamento.Data_Emissao, .Efetivado_Estoque = False, .Efetivado_Financeiro = Gerar_Receber, .Entrada_Saida = Saida, .Tipo_Operacao = Tipo,
                                              .Ordem_Financeiro = If(Gerar_Receber, Fechamento.Ordem, 0), .Observacao = Descricao,
                                              .Preco_Total_Prod = Fechamento.Valor_Total, .Preco_Final_Somado = Fechamento.Valor_Total}
+        ' The receivable heads the movement's accounts, as a movement's accounts are joined to it.
+        If Gerar_Receber Then Fechamento.Ordem_Pai = Fechamento.Ordem
         Contexto.Set(Of Movimento)().Add(Movimento)
         Contexto.SaveChanges()
         Dim Pesquisa = View_Movimento_Pesquisa.Do_Movimento(Movimento)

@@ -44,7 +44,7 @@ Public Class Classe_Financeiro_Conta_Caderno_Manutencao_v2
         MyBase.New()
         Me.Tipo_RecPag = Tipo_RecPag
         Me.Tela_Origem = Tela_Origem
-        AddHandler Pesquisa_Concluida, AddressOf Preencher_Clientes_Caixas
+        AddHandler Pesquisa_Concluida, AddressOf Preencher_Caixas
         AddHandler Detalhe_Plano_Contas3.PropertyChanged, Sub()
                                                               Envia_Propriedade_Alterada("Codigo_Plano_Contas3")
                                                               Envia_Propriedade_Alterada("Nome_Plano_Contas3")
@@ -86,25 +86,18 @@ Public Class Classe_Financeiro_Conta_Caderno_Manutencao_v2
         Filtro.Limpar_Propriedades()
     End Sub
 
-    ''' <summary>The customers' code and name and the name of the register of the sale each entry came from.</summary>
-    Private Sub Preencher_Clientes_Caixas(sender As Object, e As Pesquisa_ConcluidaEventArgs)
+    ''' <summary>The name of the register of the sale each entry came from (the customers are filled as every search of the entries fills them).</summary>
+    Private Sub Preencher_Caixas(sender As Object, e As Pesquisa_ConcluidaEventArgs)
         If e.Exception IsNot Nothing OrElse Lista Is Nothing OrElse Lista.Count = 0 Then Exit Sub
         Dim Lancamentos = Lista.Cast(Of View_Financeiro_Contas_Busca_Conta_Caderno)().ToList()
-        Dim Clientes = Lancamentos.Select(Function(L) L.Ordem_Cli_For).Distinct().ToList()
         Dim Movimentos = Lancamentos.Select(Function(L) L.Ordem_Movimento).Where(Function(O) O <> 0).Distinct().ToList()
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
-            Dim Cadastros = Contexto.Set(Of Cli_For)().Where(Function(C) Clientes.Contains(C.Ordem)).
-                            Select(Function(C) New With {C.Ordem, C.Codigo, C.Nome}).ToList().ToDictionary(Function(C) C.Ordem)
             Dim Caixas_Movimentos = (From F In Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)()
                                      Join C In Contexto.Set(Of Caixas)() On F.Ordem_Caixa Equals C.Ordem
                                      Where Movimentos.Contains(F.Ordem_Movimento)
                                      Select F.Ordem_Movimento, C.Nome).ToList().
                                     GroupBy(Function(M) M.Ordem_Movimento).ToDictionary(Function(G) G.Key, Function(G) G.First().Nome)
             For Each Lancamento In Lancamentos
-                If Cadastros.ContainsKey(Lancamento.Ordem_Cli_For) Then
-                    Lancamento.Codigo_Cliente = Cadastros(Lancamento.Ordem_Cli_For).Codigo
-                    Lancamento.Nome_Cliente = Cadastros(Lancamento.Ordem_Cli_For).Nome
-                End If
                 If Caixas_Movimentos.ContainsKey(Lancamento.Ordem_Movimento) Then Lancamento.Descricao_Caixa = Caixas_Movimentos(Lancamento.Ordem_Movimento)
             Next
         End Using

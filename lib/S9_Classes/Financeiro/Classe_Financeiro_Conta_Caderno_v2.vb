@@ -60,6 +60,22 @@ Public Class Classe_Financeiro_Conta_Caderno_v2
 
     Public Sub New()
         MyBase.New(Conexao_Atual, Ambiente.Banco_Dados.Caminho_ArqID)
+        AddHandler Pesquisa_Concluida, AddressOf Preencher_Clientes
+    End Sub
+
+    ''' <summary>The customers' code and name of the entries found, for the list's customer column.</summary>
+    Private Sub Preencher_Clientes(sender As Object, e As JaltaRio_Classe_Dados.Pesquisa_ConcluidaEventArgs)
+        If e.Exception IsNot Nothing OrElse Lista Is Nothing OrElse Lista.Count = 0 Then Exit Sub
+        Dim Lancamentos = Lista.Cast(Of View_Financeiro_Contas_Busca_Conta_Caderno)().ToList()
+        Dim Clientes = Lancamentos.Select(Function(L) L.Ordem_Cli_For).Distinct().ToList()
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
+            Dim Cadastros = Contexto.Set(Of Cli_For)().Where(Function(C) Clientes.Contains(C.Ordem)).
+                            Select(Function(C) New With {C.Ordem, C.Codigo, C.Nome}).ToList().ToDictionary(Function(C) C.Ordem)
+            For Each Lancamento In Lancamentos.Where(Function(L) Cadastros.ContainsKey(L.Ordem_Cli_For))
+                Lancamento.Codigo_Cliente = Cadastros(Lancamento.Ordem_Cli_For).Codigo
+                Lancamento.Nome_Cliente = Cadastros(Lancamento.Ordem_Cli_For).Nome
+            Next
+        End Using
     End Sub
 
     Public Overrides Property Linha As View_Financeiro_Contas_Busca_Conta_Caderno
@@ -67,6 +83,8 @@ Public Class Classe_Financeiro_Conta_Caderno_v2
             Return MyBase.Linha
         End Get
         Set(value As View_Financeiro_Contas_Busca_Conta_Caderno)
+            ' A new entry left for one read from the search is not written with it.
+            If Linha_Nova AndAlso MyBase.Linha IsNot Nothing AndAlso MyBase.Linha IsNot value Then Contexto_Linha.Entry(MyBase.Linha).State = System.Data.Entity.EntityState.Detached
             MyBase.Linha = value
             If value Is Nothing Then Exit Property
             ' An entry read from the search is written back over itself; only one never written (Ordem 0) is inserted.
