@@ -98,10 +98,10 @@ Partial Public Class Tela_Financeiro_Conciliacao_Bancaria
 
         ' Esta chamada é exigida pelo designer.
         InitializeComponent()
+        _Detalhe_Conta = New Detalhes_Sub_Tabela(Of Contas_Bancarias)(S9_Ambiente.Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+
         ' Mostra o próprio objeto para a Tela poder analisar
         Me.DataContext = Me
-
-        _Detalhe_Conta = New Detalhes_Sub_Tabela(Of Contas_Bancarias)(S9_Ambiente.Ambiente.Banco_Dados.Conexao_Shop8, "Codigo", "Nome", "Ordem")
 
     End Sub
 
