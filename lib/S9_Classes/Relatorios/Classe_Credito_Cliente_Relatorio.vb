@@ -25,9 +25,12 @@ Public Class Classe_Credito_Cliente_Relatorio
         Return If(Tela = Tela_De_Origem.Relatorio_Credito_Cliente_Faturado, Pagar_Receber.Pagar, Pagar_Receber.Receber)
     End Function
 
-    ''' <summary>The lines of the credits given, by person and date, with what was used and what is left.</summary>
+    ''' <summary>
+    ''' The lines of the credits given, by person and date, with what was used and what is left; a credit read once for each
+    ''' of its movements is one line.
+    ''' </summary>
     Public Shared Function Montar_Linhas(Creditos As IEnumerable(Of Tuple(Of Cli_For, Financeiro_Contas))) As List(Of Linha_Credito_Cliente)
-        Return Creditos.Select(Function(C) New Linha_Credito_Cliente With {.Codigo = C.Item1.Codigo, .Nome = C.Item1.Nome, .Data_Emissao = C.Item2.Data_Emissao,
+        Return Creditos.GroupBy(Function(C) C.Item2.Ordem).Select(Function(G) G.First()).Select(Function(C) New Linha_Credito_Cliente With {.Codigo = C.Item1.Codigo, .Nome = C.Item1.Nome, .Data_Emissao = C.Item2.Data_Emissao,
                                                                           .Descricao = C.Item2.Descricao, .Valor = C.Item2.Valor_Total, .Utilizado = C.Item2.Valor_Pago,
                                                                           .Saldo = C.Item2.Valor_Total - C.Item2.Valor_Pago}).
                         OrderBy(Function(L) L.Nome).ThenBy(Function(L) L.Data_Emissao).ToList()
