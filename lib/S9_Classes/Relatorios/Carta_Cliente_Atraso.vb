@@ -5,5 +5,7 @@ Public Class Carta_Cliente_Atraso
     Public Property Carta As String
     Public Property Contas As String
     Public Property Total As Decimal
+    ''' <summary>The customer's e-mail the letter is sent to, when it is sent.</summary>
+    Public Property Email As String
 
 End Class
