@@ -7,7 +7,8 @@ Public Class Comparativo_Vendas_Compras_Testes
     <Fact>
     Public Sub Compras_E_Vendas_Somam_Por_Mes_Na_Ordem_Dos_Meses()
         Dim Movimentos = {New Movimento With {.Data = New Date(2026, 2, 3), .Entrada_Saida = "S", .Preco_Final_Somado = 10D},
-                          New Movimento With {.Data = New Date(2026, 1, 9), .Entrada_Saida = "E", .Preco_Final_Somado = 30D},
+                          New Movimento With {.Data = New Date(2026, 1, 9), .Entrada_Saida = "E", .Tipo_Operacao = Classe_Ultima_Compra_Relatorio.Tipos_Compra(0), .Preco_Final_Somado = 30D},
+                          New Movimento With {.Data = New Date(2026, 1, 12), .Entrada_Saida = "E", .Tipo_Operacao = "DEV", .Preco_Final_Somado = 10D},
                           New Movimento With {.Data = New Date(2026, 1, 20), .Entrada_Saida = "S", .Preco_Final_Somado = 5D},
                           New Movimento With {.Data = New Date(2026, 2, 28), .Entrada_Saida = "S", .Preco_Final_Somado = 7D}}
 

@@ -52,14 +52,14 @@ Public Class Classe_Relatorio_Comparativo_Vendas_Compras
         End Get
     End Property
 
-    ''' <summary>The months' entry and exit totals from the movements (value and date of each), by month.</summary>
+    ''' <summary>The months' purchase (entries of a purchase operation, Tipos_Compra) and exit totals from the movements (value and date of each), by month.</summary>
     Public Shared Function Totalizar(Movimentos As IEnumerable(Of Movimento), Codigo_Entrada As String, Codigo_Saida As String) As List(Of Item_Relatorio_Comparativo_Vendas_Compras)
         Return (From M In Movimentos Where M.Data.HasValue
                 Group M By M.Data.Value.Year, M.Data.Value.Month Into Do_Mes = Group
                 Order By Year, Month
                 Select New Item_Relatorio_Comparativo_Vendas_Compras With {
                     .Ano = Year, .Mes = Month,
-                    .Valor_Entrada = Do_Mes.Where(Function(X) X.Entrada_Saida = Codigo_Entrada).Sum(Function(X) X.Preco_Final_Somado),
+                    .Valor_Entrada = Do_Mes.Where(Function(X) X.Entrada_Saida = Codigo_Entrada AndAlso Classe_Ultima_Compra_Relatorio.Tipos_Compra.Contains(X.Tipo_Operacao)).Sum(Function(X) X.Preco_Final_Somado),
                     .Valor_Saida = Do_Mes.Where(Function(X) X.Entrada_Saida = Codigo_Saida).Sum(Function(X) X.Preco_Final_Somado)}).ToList()
     End Function
 
