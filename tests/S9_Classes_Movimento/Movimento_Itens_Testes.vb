@@ -125,4 +125,17 @@ Public Class Movimento_Itens_Testes
         Assert.Empty(I.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Serie)
     End Sub
 
+    ''' <summary>A product typed on an item takes its price in the item's price table.</summary>
+    <Fact>
+    Public Sub Produto_Achado_Toma_O_Preco_Da_Tabela_Do_Item()
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Novo = Item(2D, 0D)
+                Novo.Linha_Banco_Dados.Ordem_Tabela_Preco = 2
+                Assert.True(Novo.Acha_Produto("P1"))
+                Assert.Equal({10D, 20D}, {Novo.Preco_Unitario, Novo.Preco_Total_Com_Desconto})
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Prod_Serv", {New Prod_Serv With {.Ordem = 5, .Codigo = "P1"}}},
+                                                                 {"Prod_Serv_Precos", {New Prod_Serv_Precos With {.Ordem_Prod_Serv = 5, .Ordem_Tabela_Preco = 2, .Preco = 10D}}}})
+    End Sub
+
 End Class

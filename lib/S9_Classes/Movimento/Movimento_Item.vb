@@ -263,7 +263,8 @@ Public Class Movimento_Item
 
     ''' <summary>
     ''' Makes the product of the code (the product's or its complete grade code) the item's one,
-    ''' with its code, name and type (product or service); False when none has it.
+    ''' with its code, name and type (product or service) and its price in the item's price table
+    ''' (as the grade typing finds it); False when none has it.
     ''' </summary>
     Public Function Acha_Produto(Codigo As String) As Boolean
         If String.IsNullOrWhiteSpace(Codigo) Then Return False
@@ -274,6 +275,11 @@ Public Class Movimento_Item
             _Linha_Banco_Dados.Codigo = .Codigo
             _Linha_Banco_Dados.Nome = .Nome
             _Linha_Banco_Dados.Tipo = .Tipo
+            If _Linha_Banco_Dados.Ordem_Tabela_Preco > 0 Then
+                Controlador_Prod_Serv.Buscar_Preco(.Ordem, _Linha_Banco_Dados.Ordem_Tabela_Preco)
+                Preco_Unitario = Controlador_Prod_Serv.Controlador_Precos.Preco_Buscado
+                Preco_Unitario_Original = Preco_Unitario
+            End If
         End With
         Envia_Propriedade_Alterada("Linha_Banco_Dados")
         Return True
