@@ -36,4 +36,15 @@ Public Class Ordem_Servico_Lancamento_Testes
         Assert.Equal(41, CInt(Servidor.Inserida("Movimento_Ordem_Servico")("Ordem")))
     End Sub
 
+    ''' <summary>The service order search (and the OS import) lists service orders only, with no detail filter too.</summary>
+    <Fact>
+    Public Sub Busca_Sem_Filtro_Lista_So_Ordens_De_Servico()
+        Consultas_Traduzidas_Testes.Comandos(
+            Sub()
+                Using Contexto As New S9_Classe_Dados.S9DbContext(Sem_Servidor.Conexao)
+                    Assert.Contains("[Movimento_Ordem_Servico]", New Classe_Saida_Tela_Ordem_Servico().Monta_Query_Pro(Contexto).ToString())
+                End Using
+            End Sub)
+    End Sub
+
 End Class

@@ -53,15 +53,14 @@ Public Class Classe_Saida_Tela_Ordem_Servico
     End Function
 
     ''' <summary>
-    ''' The movement search, kept to the service orders whose details hold the texts of the filters'
-    ''' Detalhe_1 ... Detalhe_8.
+    ''' The movement search, kept to the service orders (those whose details hold the texts of the filters'
+    ''' Detalhe_1 ... Detalhe_8 given).
     ''' </summary>
     Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
         Dim Consulta = DirectCast(MyBase.Monta_Query_Pro(Contexto_Pesquisa), IQueryable(Of View_Movimento_Pesquisa))
         Dim Ordens As IQueryable(Of Movimento_Ordem_Servico) = Contexto_Pesquisa.Set(Of Movimento_Ordem_Servico)()
         Dim F = Controlador_Filtros
         Dim D1 = F.Detalhe_1, D2 = F.Detalhe_2, D3 = F.Detalhe_3, D4 = F.Detalhe_4, D5 = F.Detalhe_5, D6 = F.Detalhe_6, D7 = F.Detalhe_7, D8 = F.Detalhe_8
-        If {D1, D2, D3, D4, D5, D6, D7, D8}.All(Function(D) String.IsNullOrWhiteSpace(D)) Then Return Consulta
         If D1 <> "" Then Ordens = Ordens.Where(Function(O) O.Detalhe_1.Contains(D1))
         If D2 <> "" Then Ordens = Ordens.Where(Function(O) O.Detalhe_2.Contains(D2))
         If D3 <> "" Then Ordens = Ordens.Where(Function(O) O.Detalhe_3.Contains(D3))
