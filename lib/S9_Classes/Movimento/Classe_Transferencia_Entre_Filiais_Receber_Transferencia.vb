@@ -136,6 +136,8 @@ Public Class Classe_Transferencia_Entre_Filiais_Receber_Transferencia
     ''' supplier chosen, and marks the transfer received by that entry. An item refused stops it.
     ''' </summary>
     Public Sub Receber_Transferencia(Tela As System.Windows.Threading.Dispatcher)
+        ' The supplier is the one chosen: reading the transfer again puts back its movement's own.
+        Dim Ordem_Fornecedor = Controlador_Transferencia.Ordem_Cli_For
         Dim De_Arquivo = Tipo_Transferencia = Tipo_Transferencia_Arquivo
         If De_Arquivo Then
             If _Arquivo_Validado = "" OrElse _Arquivo_Validado <> Caminho_Arquivo Then Validar_Itens_Arquivo_Transferencia(Tela)
@@ -144,7 +146,6 @@ Public Class Classe_Transferencia_Entre_Filiais_Receber_Transferencia
         End If
         Dim Ordem_Operacao = Classe_Configuracoes_Filtros_Movimento.Ordem_Detalhe(Detalhe_Operacao_Entrada)
         If Ordem_Operacao = 0 Then Throw New Campo_Obrigatorio_Branco("Operação de Entrada", "Informe a operação de entrada.")
-        Dim Ordem_Fornecedor = Controlador_Transferencia.Ordem_Cli_For
         If Ordem_Fornecedor = 0 Then Throw New Campo_Obrigatorio_Branco("Fornecedor", "Informe o fornecedor da entrada.")
 
         Dim Entrada = Controlador_Transferencia.Controlador_Entrada_Transferencia
