@@ -82,6 +82,10 @@ Partial Public MustInherit Class MovementScreenBase
         'O vendedor 2 será removido, não terá como desfazer
         Controlador_Movimento.Controlador_Vendedor_2.Nova_Linha()
         Controlador_Movimento.Linha.Ordem_Vendedor2 = 0
+        ' The items already entered lose him too, as TROCAR gives its seller to every item.
+        For Each Item In Controlador_Movimento.Controlador_Itens.Lista_Sem_Excluidos
+            Item.Linha_Banco_Dados.Ordem_Vendedor2 = 0 : Item.Linha_Banco_Dados.Codigo_Vendedor2 = 0 : Item.Linha_Banco_Dados.Nome_Vendedor2 = ""
+        Next
         ' The item line held by Controlador_Itens also carries salesperson 2. Its detail,
         ' controller and stored order, code and name are reset so they match the cleared header.
         Controlador_Movimento.Controlador_Itens.Linha.Detalhe_Vendedor2.Inicializar()
