@@ -251,9 +251,9 @@ Atualiza_Financeiro:
 
             End Sub
 
-        ' "C" is the default for every operation that is not an entry. Entries use "F".
+        ' "C" is the default for every operation that is not an entry. Entries use "F"; before an operation is chosen, the movement's own direction.
         Tipo_Operacao = "C"
-        If Ex_Enumeradores.Ler_Item(Of Enumerador.Tipos_Operacao, String)(Controlador_Movimento.Controlador_Operacoes.Linha.Entrada_Saida) = Enumerador.Tipos_Operacao.Entrada Then
+        If If(Controlador_Movimento.Controlador_Operacoes.Linha.Ordem = 0, Controlador_Movimento.Entrada_Saida_Enum, Ex_Enumeradores.Ler_Item(Of Enumerador.Tipos_Operacao, String)(Controlador_Movimento.Controlador_Operacoes.Linha.Entrada_Saida)) = Enumerador.Tipos_Operacao.Entrada Then
             Tipo_Operacao = "F"
         End If
 
