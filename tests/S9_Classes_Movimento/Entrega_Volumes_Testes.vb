@@ -34,4 +34,17 @@ Public Class Entrega_Volumes_Testes
             End Sub)
     End Sub
 
+    ''' <summary>A seal given to a new volume (under its key 0) is written under the volume when the volume is.</summary>
+    <Fact>
+    Public Sub Lacre_Do_Volume_Novo_Fica_Com_O_Volume_Gravado()
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Volumes As New Classe_Entrega_Volumes
+                Volumes.Nova_Linha()
+                Volumes.Linha.Quantidade = 3
+                Volumes.Gravar_Linha()
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Movimento_Entrega_Volumes_Lacres", {New Movimento_Entrega_Volumes_Lacres With {.Ordem = 4, .Numero_Lacre = "L-002"}}}})
+        Assert.Equal(Servidor.Inserida("Movimento_Entrega_Volumes")("Ordem"), Servidor.Atualizada("Movimento_Entrega_Volumes_Lacres")("@0"))
+    End Sub
+
 End Class

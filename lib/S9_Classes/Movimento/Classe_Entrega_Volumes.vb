@@ -64,6 +64,21 @@ Public Class Classe_Entrega_Volumes
         _Controlador_Lacres.Pesquisar(0)
     End Sub
 
+    ''' <summary>Writes the volume; a new one takes the seals given to it before it had its key (those of volume 0).</summary>
+    Public Overrides Sub Gravar_Linha()
+        Dim Nova = Linha_Nova
+        MyBase.Gravar_Linha()
+        If Not Nova Then Exit Sub
+        Dim Ordem_Volume = Linha.Ordem
+        Using Contexto As New S9DbContext(S9DbContext.Conexao)
+            For Each Lacre In Contexto.Set(Of Movimento_Entrega_Volumes_Lacres)().Where(Function(L) L.Ordem_Movimento_Entrega_Volumes = 0).ToList()
+                Lacre.Ordem_Movimento_Entrega_Volumes = Ordem_Volume
+            Next
+            Contexto.SaveChanges()
+        End Using
+        _Controlador_Lacres.Pesquisar(Ordem_Volume)
+    End Sub
+
     ''' <summary>A volume needs its quantity, and its net weight cannot pass its gross weight.</summary>
     Public Sub Validar_Linha()
         Validar(Linha)
