@@ -33,4 +33,17 @@ Public Class Cartoes_Movimento_Testes
         Controlador.Validar_Dados()
     End Sub
 
+    ''' <summary>The slips take the kind of the card chosen: a debit card where debit is not allowed is refused.</summary>
+    <Fact>
+    Public Sub Cartao_Escolhido_Da_Seu_Tipo_Aos_Lancamentos()
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Cartoes As New Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2(Pagar_Receber.Receber) With {.Permite_Cartao_Debito = False, .Valor = 30D}
+                Cartoes.Detalhe_Cartao.Desabilita_Buscas = True
+                Cartoes.Detalhe_Cartao.Valor_Salvar = 3
+                Assert.Equal(Tipos_Conta.Cart_o_de_D_bito, Cartoes.Tipo_Conta)
+                Assert.Throws(Of Campo_Incorreto)(Sub() Cartoes.Adicionar_Cartao())
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Administradoras_Cartao", {New Administradoras_Cartao With {.Ordem = 3, .Tipo = "7"}}}})
+    End Sub
+
 End Class
