@@ -431,6 +431,7 @@ Partial Public MustInherit Class MovementScreenBase
             Throw New InvalidOperationException("Lance ao menos um produto ou serviço antes de gravar.")
         End If
 
+        Controlador_Movimento.Verificar_Operacao_Escolhida()
         Controlador_Movimento.Verificar_Operacao_Liberada_Funcionario(Controlador_Movimento.Controlador_Operacoes.Linha.Ordem)
 
         ' Consignment and return operation types are reserved for the consignment settlement

@@ -29,6 +29,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
             Throw New InvalidOperationException("Lance ao menos um produto ou serviço antes de gravar.")
         End If
 
+        Controlador_Movimento.Verificar_Operacao_Escolhida()
         Controlador_Movimento.Verificar_Operacao_Liberada_Funcionario(Controlador_Movimento.Controlador_Operacoes.Linha.Ordem)
 
 

@@ -137,6 +137,7 @@ Public Class Movimento_Saida_Testes
                 For Each Movimento As Classe_Movimento In {New Classe_Movimento_Entrada_Tela_Entrada, New Classe_Movimento_Saida_Tela_Saida_Especial(False, S9_Ambiente.Enumerador.Movimento.Telas.Telas_Movimento.Movimento_Saida)}
                     Movimento.Nova_Linha()
                     Assert.Equal({0D, 0D}, {Movimento.Controlador_Operacoes.Linha.Ordem, Movimento.Controlador_Operacoes.Linha.Movimenta_Comissao})
+                    Assert.Equal("Por favor, escolha a operação.", Assert.Throws(Of InvalidOperationException)(Sub() Movimento.Verificar_Operacao_Escolhida()).Message)
                     Movimento.Configuracoes_Movimento.MODELO_NOTA_PADRAO = "55"
                     Movimento.Atualiza_Modelo_Nota()
                     Assert.Equal("55", Movimento.Linha.Modelo_Nota)
@@ -694,6 +695,35 @@ Public Class Movimento_Saida_Testes
                 Venda.Adiciona_Prod_Serv(True)
                 Assert.Equal({3, 2, 0, 3, 2, 5}, Venda.Controlador_Itens.Lista.SelectMany(Function(I) {I.Linha_Banco_Dados.Ordem_Vendedor, I.Linha_Banco_Dados.Ordem_Vendedor2, I.Linha_Banco_Dados.Ordem_Comissionado}))
             End Sub, Linhas)
+    End Sub
+
+    ''' <summary>A serial number typed on the product line is the item's when the product has it available; an unknown one is refused to its box.</summary>
+    <Fact>
+    Public Sub Serie_Digitada_Na_Linha_Vai_Para_O_Item()
+        Dim Venda_Com_Serie = Function(Serie As String)
+                                  Dim Venda As New Classe_Movimento_Saida_Tela_Saida(True)
+                                  Venda.Linha = New Movimento
+                                  Venda.Configuracoes_Movimento.PRODUTO_SERIE_UM_POR_LINHA = True
+                                  Venda.Controlador_Itens.Linha = New Movimento_Item_Saida With {.Quantidade = 1D}
+                                  Venda.Controlador_Itens.Linha.Linha_Banco_Dados.Ordem_Prod_Serv = 9
+                                  Venda.Controlador_Itens.Linha.Controlador_Movimento_Item_Serie.Linha.Serie = Serie
+                                  Return Venda
+                              End Function
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Venda = Venda_Com_Serie("S-001")
+                Venda.Adiciona_Prod_Serv(False)
+                Assert.Equal(11, Assert.Single(Assert.Single(Venda.Controlador_Itens.Lista_Sem_Excluidos).Controlador_Movimento_Item_Serie.Lista_Utilizados).Ordem_Prod_Serv_Serie)
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Prod_Serv_Serie", {New Prod_Serv_Serie With {.Ordem = 11, .Ordem_Prod_Serv = 9, .Serie = "S-001", .Disponivel = True}}}})
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Venda = Venda_Com_Serie("S-009")
+                Dim Avisos = 0
+                AddHandler Venda.Serie_Linha_Ocorreu_Erro, Sub(ex) Avisos += 1
+                Assert.Equal("Série", Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco)(Sub() Venda.Adiciona_Prod_Serv(False)).Nome_Campo)
+                Assert.Equal(1, Avisos)
+                Assert.Empty(Venda.Controlador_Itens.Lista_Sem_Excluidos)
+            End Sub)
     End Sub
 
 End Class

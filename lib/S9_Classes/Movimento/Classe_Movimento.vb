@@ -656,6 +656,11 @@ Public MustInherit Class Classe_Movimento
         End If
     End Sub
 
+    ''' <summary>Refuses to write a movement whose operation is still the empty row (none chosen), as the start panels refuse it.</summary>
+    Public Sub Verificar_Operacao_Escolhida()
+        If Controlador_Operacoes.Linha Is Nothing OrElse Controlador_Operacoes.Linha.Ordem = 0 Then Throw New InvalidOperationException("Por favor, escolha a operação.")
+    End Sub
+
     ''' <summary>
     ''' Refuses an operation the current employee may not use: an employee with operations released
     ''' to him (View_Funcionarios_Operacoes_Saida / _Entrada, by the movement's kind) uses only those.
@@ -976,11 +981,52 @@ Public MustInherit Class Classe_Movimento
     Public Overridable Sub Adiciona_Prod_Serv(Validar As Boolean)
         Verifica_Movimento_Nao_Efetivado()
         If Validar Then Controlador_Itens.Validar_Item(Controlador_Itens.Linha, True)
+        Lancar_Serie_Lote_Linha(Controlador_Itens.Linha)
         Configura_CFOP_Item(Controlador_Itens.Linha)
         Controlador_Itens.Lista_Adiciona_Linha(Controlador_Itens.Linha)
         If Linha.Frete_Valor_Somado <> 0 OrElse Linha.Despesa_Acessoria <> 0 Then Controlador_Itens.Configurar_Impostos_Itens()
         Movimento_Alterado = True
         Calcula_Campos_Totalizadores(Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' With the serial numbers or lots entered on the product line (PRODUTO_SERIE_UM_POR_LINHA, PRODUTO_LOTE_UM_POR_LINHA),
+    ''' the one typed on the item's line becomes the item's, found among the product's as the serial panel finds one: an
+    ''' exit takes one the product has (a serial number available), an entry brings in a new serial number. A refusal is
+    ''' told to the screen, which marks the box (Serie_Linha_Ocorreu_Erro, Lote_Linha_Ocorreu_Erro), and thrown on.
+    ''' </summary>
+    Private Sub Lancar_Serie_Lote_Linha(Item As Movimento_Item)
+        Dim Entrada = Entrada_Saida_Enum = Tipos_Operacao.Entrada
+        Dim Produto = Item.Linha_Banco_Dados.Ordem_Prod_Serv.GetValueOrDefault()
+        Dim Serie = Item.Controlador_Movimento_Item_Serie.Linha
+        If Configuracoes_Movimento.PRODUTO_SERIE_UM_POR_LINHA AndAlso Serie IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(Serie.Serie) Then
+            Try
+                If Not Item.Controlador_Movimento_Item_Serie.Localiza(Serie.Serie, Entrada) Then Throw New Campo_Obrigatorio_Branco("Série", "A série " & Serie.Serie.Trim & If(Entrada, " já existe", " não está disponível") & " para este produto.")
+                Serie.Ordem_Prod_Serv = Produto
+                Item.Controlador_Movimento_Item_Serie.Gravar_Linha()
+            Catch ex As Exception
+                Avisar_Erro_Serie(ex)
+                Throw
+            End Try
+        End If
+        Dim Lote = Item.Controlador_Movimento_Item_Lote.Linha
+        If Configuracoes_Movimento.PRODUTO_LOTE_UM_POR_LINHA AndAlso Lote IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(Lote.Lote) Then
+            Try
+                Dim Texto = Lote.Lote.Trim
+                Dim Existente As Prod_Serv_Lote
+                Using Contexto As New S9DbContext(S9DbContext.Conexao)
+                    Existente = Contexto.Set(Of Prod_Serv_Lote)().FirstOrDefault(Function(L) L.Ordem_Prod_Serv = Produto AndAlso L.Lote = Texto)
+                End Using
+                If Existente Is Nothing AndAlso Not Entrada Then Throw New Campo_Obrigatorio_Branco("Lote", "O lote " & Texto & " não existe para este produto.")
+                If Existente IsNot Nothing Then Lote.Ordem_Prod_Serv_Lote = Existente.Ordem : Lote.Data_Validade = Existente.Data_Validade : Lote.Quantidade_Disponivel = Existente.Quantidade
+                Lote.Ordem_Prod_Serv = Produto
+                Lote.Quantidade_Itens = Item.Quantidade
+                Item.Controlador_Movimento_Item_Lote.Gravar_Linha()
+            Catch ex As Exception
+                Avisar_Erro_Lote(ex)
+                Throw
+            End Try
+        End If
     End Sub
 
     ''' <summary>

@@ -16,6 +16,7 @@ Public Class Classe_Movimento_Item_Lote
         Dim Atual = Item.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Lote
         _Lista_Utilizados = If(TryCast(Atual, List(Of View_Movimento_Prod_Serv_Lote)), New List(Of View_Movimento_Prod_Serv_Lote)(If(Atual, New List(Of View_Movimento_Prod_Serv_Lote))))
         Item.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Lote = _Lista_Utilizados
+        Nova_Linha()
     End Sub
 
     ''' <summary>The lots of the item.</summary>
