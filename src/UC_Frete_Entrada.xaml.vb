@@ -32,6 +32,10 @@ Public Class FreteEntradaControl
 
         _Controlador_Movimento = _Tela_Pai.Controlador_Movimento
 
+        ' The boxes stand for the movement's members (who pays, the freight values, the carrier, the description).
+        Pago_Por.Lista = JaltaRio_Funcoes.Ex_Enumeradores.Listar(Of Enumerador.Tipo_Recebimento_Frete)(Nothing)
+        Me.DataContext = _Controlador_Movimento
+
     End Sub
 #End Region
 
