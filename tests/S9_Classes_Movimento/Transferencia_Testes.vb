@@ -102,4 +102,27 @@ Public Class Transferencia_Testes
             End Sub)
     End Sub
 
+    ''' <summary>Received with supplier 77 chosen, the entry is looked up as 77's, not as the transfer movement's own customer (55).</summary>
+    <Fact>
+    Public Sub Transferencia_Recebida_E_Do_Fornecedor_Escolhido()
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Receber As New Classe_Transferencia_Entre_Filiais_Receber_Transferencia
+                Receber.Detalhes_Transferencia.Desabilita_Buscas = True
+                Receber.Detalhes_Transferencia.Valor_Salvar = 1
+                Receber.Detalhe_Operacao_Entrada.Desabilita_Buscas = True
+                Receber.Detalhe_Operacao_Entrada.Valor_Salvar = 4
+                Receber.Controlador_Transferencia.Ordem_Cli_For = 77
+                Try
+                    Receber.Receber_Transferencia(Nothing)
+                Catch
+                End Try
+            End Sub, New Dictionary(Of String, IEnumerable) From {
+                {"Movimento", {New S9_Classe_Dados.Movimento With {.Ordem = 1, .Ordem_Cli_For = 55, .Ordem_Filial = 1, .Entrada_Saida = "S"}}},
+                {"Movimento_Transferencias", {New S9_Classe_Dados.Movimento_Transferencias With {.Ordem_Movimento = 1, .Ordem_Filial_Para = 3,
+                    .Situacao = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Situacao_Transferencia.Efetivada))}}},
+                {"Operacoes", {New S9_Classe_Dados.Operacoes With {.Ordem = 4, .Entrada_Saida = "E"}}}})
+        Assert.Contains(Servidor.Valores, Function(V) V.Values.Contains(77))
+    End Sub
+
 End Class
