@@ -46,7 +46,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2
         AddHandler Detalhe_Cartao.Valor_SalvarChanged, AddressOf Carregar_Faixas
     End Sub
 
-    ''' <summary>Reads the branch ranges of the administrator chosen; unless the screen fixes the kind, the slips take his (Tipo).</summary>
+    ''' <summary>Reads the branch ranges of the administrator chosen; unless the screen fixes the kind, the slips take his kind of card (Tipo), when he has one.</summary>
     Private Sub Carregar_Faixas()
         Dim Administradora = CInt(Val(If(Detalhe_Cartao.Valor_Salvar, 0)))
         If Administradora = 0 OrElse String.IsNullOrWhiteSpace(Conexao) Then
@@ -57,7 +57,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2
             Faixas_Cartao = Contexto.Set(Of Administradoras_Cartao_Filial_Conta)().Where(Function(F) F.Ordem_Administradora_Cartao = Administradora).ToList()
             If Not Fixar_Tipo_Cartao Then
                 Dim Tipo = Contexto.Set(Of Administradoras_Cartao)().Where(Function(A) A.Ordem = Administradora).Select(Function(A) A.Tipo).FirstOrDefault()
-                Tipo_Conta = Classe_Administradora_Cartoes.Tipos_Cartao.Where(Function(T) Classe_Financeiro_Contas_Filtros_v2.Codigo(T) = Tipo).DefaultIfEmpty(Tipos_Conta.Cartoes).First()
+                Tipo_Conta = Classe_Administradora_Cartoes.Tipos_Cartao.Where(Function(T) Classe_Financeiro_Contas_Filtros_v2.Codigo(T) = Tipo).DefaultIfEmpty(Tipo_Conta).First()
             End If
         End Using
     End Sub

@@ -999,7 +999,7 @@ Public MustInherit Class Classe_Movimento
         Dim Entrada = Entrada_Saida_Enum = Tipos_Operacao.Entrada
         Dim Produto = Item.Linha_Banco_Dados.Ordem_Prod_Serv.GetValueOrDefault()
         Dim Serie = Item.Controlador_Movimento_Item_Serie.Linha
-        If Configuracoes_Movimento.PRODUTO_SERIE_UM_POR_LINHA AndAlso Serie IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(Serie.Serie) Then
+        If Serie IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(Serie.Serie) AndAlso Configuracoes_Movimento.PRODUTO_SERIE_UM_POR_LINHA Then
             Try
                 If Not Item.Controlador_Movimento_Item_Serie.Localiza(Serie.Serie, Entrada) Then Throw New Campo_Obrigatorio_Branco("Série", "A série " & Serie.Serie.Trim & If(Entrada, " já existe", " não está disponível") & " para este produto.")
                 Serie.Ordem_Prod_Serv = Produto
@@ -1010,7 +1010,7 @@ Public MustInherit Class Classe_Movimento
             End Try
         End If
         Dim Lote = Item.Controlador_Movimento_Item_Lote.Linha
-        If Configuracoes_Movimento.PRODUTO_LOTE_UM_POR_LINHA AndAlso Lote IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(Lote.Lote) Then
+        If Lote IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(Lote.Lote) AndAlso Configuracoes_Movimento.PRODUTO_LOTE_UM_POR_LINHA Then
             Try
                 Dim Texto = Lote.Lote.Trim
                 Dim Existente As Prod_Serv_Lote
