@@ -530,11 +530,11 @@ Partial Public MustInherit Class MovementScreenBase
     End Sub
 
     ''' <summary>
-    ''' Same call as QueryReceiptAuthorizationDefault, but for NFSe instead of NFe.
+    ''' Same call as QueryReceiptAuthorizationDefault, but for NFCe instead of NFe.
     ''' </summary>
     Private Sub QueryReceiptAuthorizationAlt()
 
-        Controlador_Movimento.Controlador_Movimento_NFe.Consultar_Recibo_Autorizacao(Identificacao_Documento.NFSe)
+        Controlador_Movimento.Controlador_Movimento_NFe.Consultar_Recibo_Autorizacao(Identificacao_Documento.NFCe)
 
     End Sub
 

@@ -976,7 +976,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
             Tela_Consult_NFe.Titulo.Text = "Consultar NFC-e"
             Tela_Consult_NFe.Controlador = Controlador_Movimento.Controlador_Movimento_NFe
             Exibir_Tela(Tela_Consult_NFe, Tela_Raiz, Tela_Em_Si, True, 300, 0, True,
-                        Sub() Controlador_Movimento.Controlador_Movimento_NFe.Consultar_Recibo_Autorizacao(Enumerador.Movimento.Identificacao_Documento.NFSe))
+                        Sub() Controlador_Movimento.Controlador_Movimento_NFe.Consultar_Recibo_Autorizacao(Enumerador.Movimento.Identificacao_Documento.NFCe))
             Grava_Log_V2(Acao_INTERMEDIARIO.IMPRESSAO_VISUALIZACAO, "Consultou NFCe")
         Catch ex As Exception
             Exibir_Dialogo("Atenção", ex.Message)

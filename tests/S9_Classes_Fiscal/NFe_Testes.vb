@@ -291,6 +291,31 @@ Public Class NFe_Testes
         Assert.DoesNotContain(Servidor.Comandos, Function(C) C.StartsWith("UPDATE"))
     End Sub
 
+    ''' <summary>
+    ''' The consult of a sale's NF-e 2, cancelled (C) and so at the SEFAZ (101): the note stays cancelled, and the consult
+    ''' ends (Consulta_WebService_Concluida, which lifts the consult screen's wait) with the answer kept.
+    ''' </summary>
+    <Fact>
+    Public Sub Consulta_Da_Nota_Cancelada_A_Mantem_Cancelada_E_Termina()
+        Na_Pasta_Do_Programa(
+            Sub(Pasta)
+                Dim Chave = New String("3"c, 44)
+                IO.File.WriteAllText(IO.Path.Combine(Pasta, "Servico_NFe_SEFAZ.xml"), "<SEFAZ Protocolo=""1""><Nota Chave=""" & Chave & """ Situacao=""101""/></SEFAZ>")
+                Dim Cancelada As New View_Movimento_Resumo_NFe With {.Ordem = 5, .Ordem_Movimento = 7, .Modelo = "55", .Chave_Acesso = Chave, .Situacao = "C", .XML_Cancelamento = "<procEventoNFe/>"}
+                Dim Concluidas As Integer
+                Consultas_Traduzidas_Testes.Servidor(
+                    Sub()
+                        S9_Ambiente.Ambiente.Filial_Atual.Instancia = New Filiais With {.Ordem = 3, .UF = "SP"}
+                        Dim Venda As New Classe_Movimento_Saida_Tela_Saida(True) With {.Linha = New Movimento With {.Ordem = 7}}
+                        Dim NFe = Venda.Controlador_Movimento_NFe
+                        AddHandler NFe.Consulta_WebService_Concluida, Sub() Concluidas += 1
+                        NFe.Consultar_Recibo_Autorizacao(S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe)
+                        Assert.Equal({"101", "C", "<procEventoNFe/>"}, {CStr(NFe.RetconsSitNFe.cStat), NFe.Linha.Situacao, NFe.Linha.XML_Cancelamento})
+                    End Sub, New Dictionary(Of String, IEnumerable) From {{"View_Movimento_Resumo_NFe", {Cancelada}}})
+                Assert.Equal(1, Concluidas)
+            End Sub)
+    End Sub
+
     ''' <summary>P1 (exit tax class 1, entry class 3), P2 (exit class 2) and S1, a service with no class.</summary>
     Private Shared ReadOnly Produtos As Prod_Serv() = {New Prod_Serv With {.Ordem = 1, .Codigo = "P1", .Ordem_Classe_Imposto_Saida = 1, .Ordem_Classe_Imposto_Entrada = 3, .Ordem_NCM = 1},
                                                       New Prod_Serv With {.Ordem = 2, .Codigo = "P2", .Ordem_Classe_Imposto_Saida = 2, .Ordem_NCM = 1},
@@ -635,8 +660,9 @@ Public Class NFe_Testes
         Dim Documentos As New Classe_Movimento_Documentos_Fiscais
         Documentos.Inicia_Lista_Nao_Editavel({Preencher_Documento_Fiscal(Nota, New Movimento_Documentos_Fiscais)})
         Dim Documento = Documentos.Resumo_Documento("55")
-        Assert.Equal({"7", "1", "42", Nota.Chave_Acesso, "135240000000001", "02/05/2024"},
-                     {CStr(Documento.Ordem_Movimento), Documento.Serie, Documento.Numero, Documento.Chave_Acesso, Documento.Protocolo_Autorizacao, Documento.Data_Emissao.Value.ToString("dd/MM/yyyy")})
+        ' Issued here (P), as the sale screens' XML exports ask of an NF-e.
+        Assert.Equal({"7", "P", "1", "42", Nota.Chave_Acesso, "135240000000001", "02/05/2024"},
+                     {CStr(Documento.Ordem_Movimento), Documento.Tipo_Documento, Documento.Serie, Documento.Numero, Documento.Chave_Acesso, Documento.Protocolo_Autorizacao, Documento.Data_Emissao.Value.ToString("dd/MM/yyyy")})
     End Sub
 
     <Fact>

@@ -403,7 +403,8 @@ Public Class Classe_Movimento_NFe
     ''' <summary>
     ''' Asks the SEFAZ the answer to the sending of the movement's note (of the model of Identificacao): when it was
     ''' authorised (cStat 100) the protocol is written and Processar_Impressao_Danfe is raised; otherwise the note keeps
-    ''' the SEFAZ's reason and Nota_Enviada_Com_Erro is set.
+    ''' the SEFAZ's reason and Nota_Enviada_Com_Erro is set. Consulta_WebService_Concluida is raised once the answer is
+    ''' kept (RetconsSitNFe), whatever it says.
     ''' </summary>
     Public Sub Consultar_Recibo_Autorizacao(Identificacao As Identificacao_Documento)
         Nota_Enviada_Com_Erro = False
@@ -419,6 +420,7 @@ Public Class Classe_Movimento_NFe
             Else
                 Nota_Enviada_Com_Erro = True
             End If
+            RaiseEvent Consulta_WebService_Concluida()
         Catch ex As Exception
             Nota_Enviada_Com_Erro = True
             Mensagem = ex.Message
@@ -461,11 +463,12 @@ Public Class Classe_Movimento_NFe
 
     ''' <summary>
     ''' Writes the SEFAZ's answer about a note: authorised (cStat 100) the note keeps its protocol (A) and the movement's
-    ''' fiscal document is written; any other answer is kept in the note (E) with its code and reason. True when authorised.
+    ''' fiscal document is written; a note the answer says is cancelled (101, 151, 155) stays cancelled (C) with its
+    ''' cancellation; any other answer is kept in the note (E) with its code and reason. True when authorised.
     ''' </summary>
     Private Function Gravar_Autorizacao(Nota As View_Movimento_Resumo_NFe, Resposta As Retorno_Consulta_Situacao) As Boolean
         If Resposta.cStat <> 100 Then
-            Gravar_Situacao(Nota, "E", Resposta.cStat & " - " & Resposta.xMotivo)
+            Gravar_Situacao(Nota, If({101, 151, 155}.Contains(Resposta.cStat), "C", "E"), Resposta.cStat & " - " & Resposta.xMotivo)
             Return False
         End If
         Nota.Protocolo_Autorizacao = Resposta.nProt
@@ -486,10 +489,11 @@ Public Class Classe_Movimento_NFe
         End Using
     End Sub
 
-    ''' <summary>Fills the movement's fiscal document with the note: model, series, number, access key, protocol and issue date.</summary>
+    ''' <summary>Fills the movement's fiscal document with the note, issued here (P): model, series, number, access key, protocol and issue date.</summary>
     Public Shared Function Preencher_Documento_Fiscal(Nota As View_Movimento_Resumo_NFe, Documento As Movimento_Documentos_Fiscais) As Movimento_Documentos_Fiscais
         With Documento
             .Ordem_Movimento = Nota.Ordem_Movimento
+            .Tipo_Documento = "P"
             .Modelo = Nota.Modelo
             .Serie = Nota.Serie
             .Numero = CStr(Nota.Numero)
