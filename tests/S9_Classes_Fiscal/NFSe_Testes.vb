@@ -46,6 +46,37 @@ Public Class NFSe_Testes
             End Sub)
     End Sub
 
+    ''' <summary>
+    ''' The batch lists the service sales waiting for their NFS-e; one, 7 (its RPS 1), sent from it takes the city's answer
+    ''' (NFS-e 1, A); sent again from the sale while read as not sent, the city's refusal (E10, the RPS already informed)
+    ''' leaves it authorised, with no error.
+    ''' </summary>
+    <Fact>
+    Public Sub NFSe_Enviada_Recebe_A_Resposta_E_Reenviada_Nao_Vira_Erro()
+        Assert.Contains("[Movimento_Dados_NFSe]", Consultas_Traduzidas_Testes.Comandos(Sub() Call New Classe_Movimento_NFSe().Atualiza_Lista_NFSe())(0))
+        NFe_Testes.Na_Pasta_Do_Programa(
+            Sub(Pasta)
+                Dim Servico = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Tipos_Prod_Serv.Servico))
+                Dim Linhas As New Dictionary(Of String, IEnumerable) From {
+                    {"Movimento", {New Movimento With {.Ordem = 7, .Sequencia = 7}}},
+                    {"View_Movimento_Prod_Serv", {New View_Movimento_Prod_Serv With {.Ordem_Movimento = 7, .Tipo = Servico, .Nome = "Conserto", .Quantidade = 1, .Preco_Unitario = 150D}}},
+                    {"Movimento_Dados_NFSe", {New Movimento_Dados_NFSe With {.Ordem_Movimento = 7, .Item_Lista_Servico = "14.01", .Aliquota_ISS = 5D}}},
+                    {"View_Movimento_Resumo_NFSe", {New View_Movimento_Resumo_NFSe With {.Ordem = 4, .Ordem_Movimento = 7, .Numero_RPS = 1, .Situacao = ""}}}}
+                Dim Aguardando As New View_Movimento_Resumo_NFSe With {.Ordem_Movimento = 7, .Situacao = ""}
+                Consultas_Traduzidas_Testes.Servidor(
+                    Sub()
+                        S9_Ambiente.Ambiente.Filial_Atual.Instancia = New Filiais With {.Ordem = 3, .CNPJ = "12.345.678/0001-95"}
+                        Dim NFSe As New Classe_Movimento_NFSe With {.Item_Selecionado = Aguardando}
+                        NFSe.Enviar_NFSe_Selecionadas()
+                        Assert.Empty(NFSe.Lista_Erros)
+                        Assert.Equal({"1", "1", "A"}, {CStr(Aguardando.Numero_RPS), Aguardando.Numero_NFSe, Aguardando.Situacao})
+                        NFSe.Enviar_NFSe_Movimento(7)
+                        Assert.Empty(NFSe.Lista_Erros)
+                        Assert.Equal({"1", "A"}, {NFSe.Item_Selecionado.Numero_NFSe, NFSe.Item_Selecionado.Situacao})
+                    End Sub, Linhas)
+            End Sub)
+    End Sub
+
     <Fact>
     Public Sub RPS_E_Montado_Dos_Servicos_Do_Movimento()
         Dim Nota As New View_Movimento_Resumo_NFSe With {.Numero_RPS = 15, .Data_Emissao = New Date(2024, 6, 3)}

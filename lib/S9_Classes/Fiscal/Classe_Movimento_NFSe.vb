@@ -73,8 +73,12 @@ Public Class Classe_Movimento_NFSe
         End Get
     End Property
 
-    ''' <summary>Searches the notes within the filters, newest first, and raises Busca_Concluida.</summary>
+    ''' <summary>
+    ''' Searches the notes within the filters, newest first, after the exits waiting for their NFS-e (Movimentos_Sem_NFSe),
+    ''' and raises Busca_Concluida.
+    ''' </summary>
     Public Sub Atualiza_Lista_NFSe()
+        Inicia_Lista_Nao_Editavel(Movimentos_Sem_NFSe(), Sem_Notificacao:=True)
         Dim Consulta As IQueryable(Of View_Movimento_Resumo_NFSe) = Contexto_Lista.Set(Of View_Movimento_Resumo_NFSe)()
         Dim F = Controlador_Filtro
         If F.Data_Inicio.HasValue Then
@@ -88,26 +92,42 @@ Public Class Classe_Movimento_NFSe
         Dim Cli_For As Integer = CInt(Val(If(F.Detalhe_Cli_For.Valor_Salvar, 0)))
         If Cli_For <> 0 Then Consulta = Consulta.Where(Function(N) N.Ordem_Cli_For = Cli_For)
         If F.Somente_Pendentes Then Consulta = Consulta.Where(Function(N) N.Situacao Is Nothing OrElse N.Situacao = "" OrElse N.Situacao = "E")
-        Executa_Pesquisa(Consulta.OrderByDescending(Function(N) N.Sequencia), 1, True)
+        Executa_Pesquisa(Consulta.OrderByDescending(Function(N) N.Sequencia), 1, True, Acrescentar:=True)
         RaiseEvent Busca_Concluida()
     End Sub
+
+    ''' <summary>
+    ''' The exits of the current branch within the filters (period by the movement's date, customer) whose NFS-e data
+    ''' were saved and that have no NFS-e yet, newest first, each as a note to send (Ordem 0): the sending makes its RPS.
+    ''' </summary>
+    Private Function Movimentos_Sem_NFSe() As List(Of View_Movimento_Resumo_NFSe)
+        Dim Filial As Integer = CInt(Ambiente.Filial_Atual.Instancia.Ordem)
+        Dim Com_NFSe = Contexto_Lista.Set(Of View_Movimento_Resumo_NFSe)().Select(Function(N) N.Ordem_Movimento)
+        Dim Com_Dados = Contexto_Lista.Set(Of Movimento_Dados_NFSe)().Select(Function(D) D.Ordem_Movimento)
+        Dim Consulta = From M In Contexto_Lista.Set(Of Movimento)() Join P In Contexto_Lista.Set(Of View_Movimento_Pesquisa)() On P.Ordem_Movimento Equals M.Ordem
+                       Where M.Entrada_Saida = "S" AndAlso M.Ordem_Filial = Filial AndAlso Not M.Apagado AndAlso Not M.Invalido AndAlso
+                             Com_Dados.Contains(M.Ordem) AndAlso Not Com_NFSe.Contains(M.Ordem)
+                       Select M, P.Nome
+        Dim F = Controlador_Filtro
+        Dim Inicio As Date? = F.Data_Inicio?.Date, Fim As Date? = F.Data_Fim?.Date.AddDays(1)
+        If Inicio.HasValue Then Consulta = Consulta.Where(Function(L) L.M.Data >= Inicio.Value)
+        If Fim.HasValue Then Consulta = Consulta.Where(Function(L) L.M.Data < Fim.Value)
+        Dim Cli_For As Integer = CInt(Val(If(F.Detalhe_Cli_For.Valor_Salvar, 0)))
+        If Cli_For <> 0 Then Consulta = Consulta.Where(Function(L) L.M.Ordem_Cli_For = Cli_For)
+        Return Consulta.OrderByDescending(Function(L) L.M.Sequencia).AsEnumerable().
+            Select(Function(L) New View_Movimento_Resumo_NFSe With {.Ordem_Movimento = L.M.Ordem, .Sequencia = L.M.Sequencia, .Data_Emissao = L.M.Data, .Ordem_Cli_For = L.M.Ordem_Cli_For,
+                                                                  .Cli_For_Nome = L.Nome, .Valor_Servicos = L.M.Preco_Final_Somado, .Situacao = ""}).ToList()
+    End Function
 
     ''' <summary>Asks the city the answer to the RPS of the selected notes; the failures go to Lista_Erros.</summary>
     Public Sub Retorno()
         Lista_Erros.Clear()
         Dim Notas = If(Lista_Selecionada.Count > 0, Lista_Selecionada.ToList(), If(Item_Selecionado Is Nothing, New List(Of View_Movimento_Resumo_NFSe), New List(Of View_Movimento_Resumo_NFSe) From {Item_Selecionado}))
         If Notas.Count = 0 Then Throw New InvalidOperationException("Selecione uma NFS-e.")
-        Dim Filial = Ambiente.Filial_Atual.Instancia
         For Each Nota In Notas
             Mensagem = "Consultando o RPS " & Nota.Numero_RPS
             Try
-                Dim Resposta = System.Xml.Linq.XDocument.Parse(New Servico_NFSe_Prefeitura().Consultar_Lote_RPS(Nota.Numero_RPS, If(Filial Is Nothing, "", CStr(Filial.CNPJ))))
-                Dim InfNfse = Resposta.Descendants().FirstOrDefault(Function(E) E.Name.LocalName = "InfNfse")
-                If InfNfse Is Nothing Then Throw New InvalidOperationException("A prefeitura ainda não autorizou o RPS.")
-                Dim Valor = Function(Nome As String) If(InfNfse.Elements().FirstOrDefault(Function(E) E.Name.LocalName = Nome)?.Value, "")
-                ' The note's address at the city's portal, as the city gives it (its own field, else in the other information).
-                Dim Link = {"UrlNfse", "LinkNota", "OutrasInformacoes"}.Select(Valor).FirstOrDefault(Function(V) V.StartsWith("http"))
-                Gravar_Autorizacao(Nota, Valor("Numero"), Valor("CodigoVerificacao"), Link)
+                If Not Gravar_Retorno(Nota) Then Throw New InvalidOperationException(Sem_Autorizacao)
             Catch ex As Exception
                 Lista_Erros.Add("RPS " & Nota.Numero_RPS & ": " & ex.Message)
             End Try
@@ -115,14 +135,35 @@ Public Class Classe_Movimento_NFSe
         Mensagem = ""
     End Sub
 
-    ''' <summary>Sends to the city the RPS (made again from its movement) of the selected notes not yet authorised; the failures go to Lista_Erros.</summary>
+    Private Const Sem_Autorizacao As String = "A prefeitura ainda não autorizou o RPS."
+
+    ''' <summary>Asks the city the answer to the note's RPS and writes its NFS-e (A); False when the city has none yet.</summary>
+    Private Function Gravar_Retorno(Nota As View_Movimento_Resumo_NFSe) As Boolean
+        Dim Filial = Ambiente.Filial_Atual.Instancia
+        Dim Resposta = System.Xml.Linq.XDocument.Parse(New Servico_NFSe_Prefeitura().Consultar_Lote_RPS(Nota.Numero_RPS, If(Filial Is Nothing, "", CStr(Filial.CNPJ))))
+        Dim InfNfse = Resposta.Descendants().FirstOrDefault(Function(E) E.Name.LocalName = "InfNfse")
+        If InfNfse Is Nothing Then Return False
+        Dim Valor = Function(Nome As String) If(InfNfse.Elements().FirstOrDefault(Function(E) E.Name.LocalName = Nome)?.Value, "")
+        ' The note's address at the city's portal, as the city gives it (its own field, else in the other information).
+        Dim Link = {"UrlNfse", "LinkNota", "OutrasInformacoes"}.Select(Valor).FirstOrDefault(Function(V) V.StartsWith("http"))
+        Gravar_Autorizacao(Nota, Valor("Numero"), Valor("CodigoVerificacao"), Link)
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Sends to the city the RPS (made again from its movement) of the selected notes not yet authorised, each taking the
+    ''' city's answer; the failures go to Lista_Erros.
+    ''' </summary>
     Public Sub Enviar_NFSe_Selecionadas()
         Lista_Erros.Clear()
         For Each Nota In If(Lista_Selecionada.Count > 0, Lista_Selecionada.ToList(), If(Item_Selecionado Is Nothing, New List(Of View_Movimento_Resumo_NFSe), New List(Of View_Movimento_Resumo_NFSe) From {Item_Selecionado}))
             Mensagem = "Enviando o RPS " & Nota.Numero_RPS
             Try
                 If Nota.Situacao = "A" Then Throw New InvalidOperationException("A NFS-e já está autorizada.")
-                Enviar_RPS(Gerar_RPS_Movimento(Nota.Ordem_Movimento), Nota)
+                Dim XML = Gerar_RPS_Movimento(Nota.Ordem_Movimento)
+                ' The grid's row is the RPS made (a sale waiting for its NFS-e has none before).
+                JaltaRio_Funcoes.Objetos.Transfere_Dados(Item_Selecionado, Nota)
+                Enviar_RPS(XML, Nota)
             Catch ex As Exception
                 Lista_Erros.Add("RPS " & Nota.Numero_RPS & ": " & ex.Message)
             End Try
@@ -272,12 +313,16 @@ Public Class Classe_Movimento_NFSe
         Mensagem = ""
     End Sub
 
-    ''' <summary>Sends the batch of the note's RPS; a refusal is kept in the note (E) with its reason and thrown.</summary>
+    ''' <summary>
+    ''' Sends the batch of the note's RPS and writes the city's answer (Gravar_Retorno); a refusal is kept in the note (E)
+    ''' with its reason and thrown, unless the city already made the NFS-e of the RPS, whose answer is written.
+    ''' </summary>
     Private Sub Enviar_RPS(XML_Lote As String, Nota As View_Movimento_Resumo_NFSe)
         Dim Filial = Ambiente.Filial_Atual.Instancia
         Try
             Call New Servico_NFSe_Prefeitura().Enviar_Lote_RPS(XML_Lote, Nota.Numero_RPS, If(Filial Is Nothing, "", CStr(Filial.CNPJ)))
         Catch ex As Exception
+            If Gravar_Retorno(Nota) Then Exit Sub
             Dim Recusada As Action(Of View_Movimento_Resumo_NFSe) = Sub(R)
                                                                        R.Situacao = "E"
                                                                        R.Mensagem_Retorno = ex.Message
@@ -286,6 +331,7 @@ Public Class Classe_Movimento_NFSe
             If Not Gravar_Nota(Nota, Recusada) Then Recusada(Nota)
             Throw
         End Try
+        If Not Gravar_Retorno(Nota) Then Throw New InvalidOperationException(Sem_Autorizacao)
     End Sub
 #End Region
 
