@@ -81,4 +81,20 @@ Public Class NFe_Destinadas_Testes
         End Try
     End Sub
 
+    ''' <summary>Confirmação after Ciência of one note: the second event is a row of its own, the first left as written.</summary>
+    <Fact>
+    Public Sub Segunda_Manifestacao_E_Outro_Evento()
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Notas As New Classe_NFe_Destinadas_Notas With {.Linha = New NFe_Destinadas_Notas With {.Chave_NFe = New String("3"c, 44)}}
+                Dim Ciencia As New NFe_Destinadas_Notas_Eventos With {.Ordem = 1, .Xml_Evento = "<evento/>"}
+                Notas.Controlador_Eventos.Linha = Ciencia
+                Notas.Controlador_Eventos.Linha_Nova = False
+                Notas.Controlador_Eventos.Evento_Manifestacao_Destinatario = Tipo_Evento.Confirmacao_da_Operacao
+                Call New S9_Fiscal.Manifestacao().Gerar_XML(Notas)
+                Assert.NotSame(Ciencia, Notas.Controlador_Eventos.Linha)
+                Assert.Equal("<evento/>", Ciencia.Xml_Evento)
+            End Sub)
+    End Sub
+
 End Class

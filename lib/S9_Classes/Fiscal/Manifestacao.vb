@@ -17,7 +17,8 @@ Namespace Global.S9_Fiscal
             Dim Nota = Tela_Pai.Linha
             If Nota Is Nothing OrElse String.IsNullOrEmpty(Nota.Chave_NFe) Then Return "Selecione uma NF-e."
             Dim Eventos = Tela_Pai.Controlador_Eventos
-            If Eventos.Linha Is Nothing Then Eventos.Nova_Linha()
+            ' An event already written is kept: each event sent is its own row.
+            If Eventos.Linha Is Nothing OrElse Not Eventos.Linha_Nova Then Eventos.Nova_Linha()
             Dim Filial = Ambiente.Filial_Atual.Instancia
             Dim N As XNamespace = Classe_Movimento_NFe.Namespace_NFe
             Dim Evento = Eventos.Evento_Manifestacao_Destinatario
