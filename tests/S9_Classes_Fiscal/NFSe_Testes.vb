@@ -17,6 +17,15 @@ Public Class NFSe_Testes
         Assert.Equal("", NFSe.Mensagem)
     End Sub
 
+    ''' <summary>The rows the server holds for the sale 7 of a service (1 x 150,00) with its NFS-e data (14.01 at 5 %).</summary>
+    Private Shared Function Venda_De_Servico() As Dictionary(Of String, IEnumerable)
+        Dim Servico = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Tipos_Prod_Serv.Servico))
+        Return New Dictionary(Of String, IEnumerable) From {
+            {"Movimento", {New Movimento With {.Ordem = 7, .Sequencia = 7}}},
+            {"View_Movimento_Prod_Serv", {New View_Movimento_Prod_Serv With {.Ordem_Movimento = 7, .Tipo = Servico, .Nome = "Conserto", .Quantidade = 1, .Preco_Unitario = 150D}}},
+            {"Movimento_Dados_NFSe", {New Movimento_Dados_NFSe With {.Ordem_Movimento = 7, .Item_Lista_Servico = "14.01", .Aliquota_ISS = 5D}}}}
+    End Function
+
     ''' <summary>
     ''' The city's service: the RPS of a sale of a service (150,00, ISS 7,50) sent by its controller and its answer asked
     ''' write on the sale's RPS the NFS-e number the city gave (its first, 1) and its verification code, authorised (A).
@@ -25,11 +34,7 @@ Public Class NFSe_Testes
     Public Sub RPS_Enviado_Recebe_O_Numero_Da_NFSe()
         NFe_Testes.Na_Pasta_Do_Programa(
             Sub(Pasta)
-                Dim Servico = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Tipos_Prod_Serv.Servico))
-                Dim Linhas As New Dictionary(Of String, IEnumerable) From {
-                    {"Movimento", {New Movimento With {.Ordem = 7, .Sequencia = 7}}},
-                    {"View_Movimento_Prod_Serv", {New View_Movimento_Prod_Serv With {.Ordem_Movimento = 7, .Tipo = Servico, .Nome = "Conserto", .Quantidade = 1, .Preco_Unitario = 150D}}},
-                    {"Movimento_Dados_NFSe", {New Movimento_Dados_NFSe With {.Ordem_Movimento = 7, .Item_Lista_Servico = "14.01", .Aliquota_ISS = 5D}}}}
+                Dim Linhas = Venda_De_Servico()
                 Dim NFSe As Classe_Movimento_NFSe = Nothing
                 Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
                     Sub()
@@ -56,12 +61,8 @@ Public Class NFSe_Testes
         Assert.Contains("[Movimento_Dados_NFSe]", Consultas_Traduzidas_Testes.Comandos(Sub() Call New Classe_Movimento_NFSe().Atualiza_Lista_NFSe())(0))
         NFe_Testes.Na_Pasta_Do_Programa(
             Sub(Pasta)
-                Dim Servico = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Tipos_Prod_Serv.Servico))
-                Dim Linhas As New Dictionary(Of String, IEnumerable) From {
-                    {"Movimento", {New Movimento With {.Ordem = 7, .Sequencia = 7}}},
-                    {"View_Movimento_Prod_Serv", {New View_Movimento_Prod_Serv With {.Ordem_Movimento = 7, .Tipo = Servico, .Nome = "Conserto", .Quantidade = 1, .Preco_Unitario = 150D}}},
-                    {"Movimento_Dados_NFSe", {New Movimento_Dados_NFSe With {.Ordem_Movimento = 7, .Item_Lista_Servico = "14.01", .Aliquota_ISS = 5D}}},
-                    {"View_Movimento_Resumo_NFSe", {New View_Movimento_Resumo_NFSe With {.Ordem = 4, .Ordem_Movimento = 7, .Numero_RPS = 1, .Situacao = ""}}}}
+                Dim Linhas = Venda_De_Servico()
+                Linhas("View_Movimento_Resumo_NFSe") = {New View_Movimento_Resumo_NFSe With {.Ordem = 4, .Ordem_Movimento = 7, .Numero_RPS = 1, .Situacao = ""}}
                 Dim Aguardando As New View_Movimento_Resumo_NFSe With {.Ordem_Movimento = 7, .Situacao = ""}
                 Consultas_Traduzidas_Testes.Servidor(
                     Sub()
