@@ -208,14 +208,19 @@ Public Class Classe_Configuracoes_Email
         Return Contexto.Set(Of Configuracoes_Email)().AsNoTracking().OrderBy(Function(C) C.Configuracao).ToList()
     End Function
 
-    ''' <summary>Every server settings registered, by name, after a blank one (Ordem 0: none, or any), as a box to choose them lists them.</summary>
-    Public Shared Function Configuracoes_Para_Escolha() As List(Of Configuracoes_Email)
-        Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
-            Dim Lista = Configuracoes_Por_Nome(Contexto)
-            Lista.Insert(0, New Configuracoes_Email With {.Configuracao = ""})
-            Return Lista
-        End Using
-    End Function
+    ''' <summary>
+    ''' Every server settings registered, by name, after a blank one (Ordem 0: none, or any), read when a box to choose them
+    ''' is made (the sent e-mails' search and deletion criteria, the tab account letters).
+    ''' </summary>
+    Public Shared ReadOnly Property Configuracoes_Para_Escolha As List(Of Configuracoes_Email)
+        Get
+            Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
+                Dim Lista = Configuracoes_Por_Nome(Contexto)
+                Lista.Insert(0, New Configuracoes_Email With {.Configuracao = ""})
+                Return Lista
+            End Using
+        End Get
+    End Property
 
     ''' <summary>The server settings of that key, or (0) the first ones registered; Nothing when there are none.</summary>
     Public Shared Function Configuracao_Ou_Primeira(Contexto As S9DbContext, Ordem As Integer) As Configuracoes_Email

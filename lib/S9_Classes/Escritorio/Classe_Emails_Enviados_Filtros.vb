@@ -16,16 +16,6 @@ Public Class Classe_Emails_Enviados_Filtros
     Public ReadOnly Property Detalhe_Funcionario As New Detalhes_Sub_Tabela(Of Funcionarios)(S9DbContext.Conexao, "Codigo", "Apelido", "Ordem")
     Public Property Ordem_Configuracao_Email As Integer
 
-    Private _Lista_Configuracoes_Email As List(Of Configuracoes_Email)
-
-    ''' <summary>The e-mail configurations to choose, by name, after a blank one (Ordem 0: any).</summary>
-    Public ReadOnly Property Lista_Configuracoes_Email As List(Of Configuracoes_Email)
-        Get
-            If _Lista_Configuracoes_Email Is Nothing Then _Lista_Configuracoes_Email = Classe_Configuracoes_Email.Configuracoes_Para_Escolha()
-            Return _Lista_Configuracoes_Email
-        End Get
-    End Property
-
     ''' <summary>Which criteria a bulk deletion uses, with their values.</summary>
     Public Property Apagar_Por_Configuracao As Boolean
     Public Property Apagar_Por_Data As Boolean

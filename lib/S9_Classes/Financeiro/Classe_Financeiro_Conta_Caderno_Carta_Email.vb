@@ -33,18 +33,8 @@ Public Class Classe_Financeiro_Conta_Caderno_Carta_Email
     Public Property Somente_Dia_Fechamento As Boolean
     Public Property Dia_Fechamento_Conta As Integer
 
-    ''' <summary>The e-mail settings the letters are sent through (0: none sent).</summary>
+    ''' <summary>The e-mail settings the letters are sent through (0: none sent; the box lists Classe_Configuracoes_Email.Configuracoes_Para_Escolha).</summary>
     Public Property Ordem_Configuracao_Email As Integer
-
-    Private _Lista_Configuracoes_Email As List(Of Configuracoes_Email)
-
-    ''' <summary>The e-mail settings to choose, after a blank one (no e-mail).</summary>
-    Public ReadOnly Property Lista_Configuracoes_Email As List(Of Configuracoes_Email)
-        Get
-            If _Lista_Configuracoes_Email Is Nothing Then _Lista_Configuracoes_Email = Classe_Configuracoes_Email.Configuracoes_Para_Escolha()
-            Return _Lista_Configuracoes_Email
-        End Get
-    End Property
 
     Private _Texto_Cliente As String = ""
     ''' <summary>The text of the letter (RTF).</summary>
