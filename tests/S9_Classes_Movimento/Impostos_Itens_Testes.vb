@@ -35,4 +35,40 @@ Public Class Impostos_Itens_Testes
         Assert.Equal(110D, Movimento.Linha.Preco_Final_Somado)
     End Sub
 
+    ''' <summary>
+    ''' A purchase of P1 10 x 8,50 and P2 4 x 12,25 with 20,00 of freight typed as paid apart (Com_CIF, the box's value):
+    ''' the products share it, the purchase's total stays 134,00, and once its finance is effected the freight's payment
+    ''' is its own payable to the carrier, of the freight's description, related to the purchase's accounts.
+    ''' </summary>
+    <Fact>
+    Public Sub Frete_Pago_Separado_Rateado_Nos_Itens_E_Conta_Propria_Da_Transportadora()
+        Dim Fretes As New List(Of Decimal), Total As Decimal
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Compra As New Classe_Movimento_Entrada_Tela_Entrada
+                Compra.Nova_Linha()
+                For Each Preco In {Tuple.Create(10D, 8.5D), Tuple.Create(4D, 12.25D)}
+                    Dim Item = Compra.Controlador_Itens.Instanciar_Linha()
+                    Item.Linha_Banco_Dados.Tipo = "P"
+                    Item.Quantidade = Preco.Item1
+                    Item.Preco_Unitario = Preco.Item2
+                    Compra.Controlador_Itens.Lista_Adiciona_Linha(Item)
+                Next
+                Compra.Linha.Frete_Valor_Separado_Somado = 20D
+                Compra.Linha.Frete_Descricao_Conta = "Frete NF 401"
+                Compra.Controlador_Movimento_Entrega.Linha.Ordem_Transportadora = 7
+                Compra.Controlador_Formas_Recebimento_Pagamento_Frete.Controlador_Parcelamento.Lista_Formas_Contas.Add(
+                    New Financeiro_Formas_Recebimento_Pagamento_Contas_v2 With {.Tipo = "1", .Valor = 20D, .Numero_Parcela = 1, .Quantidade_Parcelas = 1, .Data_Vencimento = #7/10/2026#})
+                Compra.Gravar()
+                Compra.Linha.Efetivando_Financeiro = True
+                Compra.Efetiva_GravaAsync().Wait()
+                Fretes.AddRange(Compra.Controlador_Itens.Lista_Produtos_Sem_Excluidos.Select(Function(I) I.Linha_Banco_Dados.Frete_Valor))
+                Total = Compra.Linha.Preco_Final_Somado
+            End Sub)
+        Assert.Equal({12.69D, 7.31D}, Fretes)
+        Assert.Equal(134D, Total)
+        Dim Conta = Servidor.Inserida("Financeiro_Contas")
+        Assert.Equal({"20", "7", "Frete NF 401"}, {Conta("Valor_Total"), Conta("Ordem_Cli_For"), Conta("Descricao")}.Select(Function(V) CStr(V)))
+    End Sub
+
 End Class

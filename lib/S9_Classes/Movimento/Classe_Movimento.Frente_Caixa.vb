@@ -230,11 +230,16 @@ Partial Public Class Classe_Movimento
                 Formas.Ocorreu_Alteracao = False
             End If
             If Linha.Efetivando_Financeiro Then Linha.Efetivado_Financeiro = True
+            If Linha.Efetivando_Financeiro Then Gravar_Pagamento_Frete()
         End If
         Linha.Efetivando_Estoque = 0
         Linha.Efetivando_Financeiro = False
         Gravar()
     End Function
+
+    ''' <summary>Writes, as the movement's finance is effected, the payment of its freight paid apart (the entry's); other movements have none.</summary>
+    Protected Overridable Sub Gravar_Pagamento_Frete()
+    End Sub
 #End Region
 
 End Class

@@ -598,6 +598,8 @@ Public MustInherit Class Classe_Movimento
     Private Sub Linha_Alterada(sender As Object, e As ComponentModel.PropertyChangedEventArgs)
         If Not Desabilita_Verificador_Movimento_Alterado Then Movimento_Alterado = True
         If e.PropertyName = "Ordem_Tabela_Preco" AndAlso Atualizar_Precos Then Aplicar_Tabela_Preco(DirectCast(sender, Movimento).Ordem_Tabela_Preco)
+        ' The freight typed as paid apart is shared among the products as the freight of the invoice is (Configurar_Impostos_Itens).
+        If e.PropertyName = "Frete_Valor_Separado_Somado" Then Controlador_Itens.Configurar_Impostos_Itens()
     End Sub
 
     ''' <summary>
@@ -984,7 +986,7 @@ Public MustInherit Class Classe_Movimento
         Lancar_Serie_Lote_Linha(Controlador_Itens.Linha)
         Configura_CFOP_Item(Controlador_Itens.Linha)
         Controlador_Itens.Lista_Adiciona_Linha(Controlador_Itens.Linha)
-        If Linha.Frete_Valor_Somado <> 0 OrElse Linha.Despesa_Acessoria <> 0 Then Controlador_Itens.Configurar_Impostos_Itens()
+        If Linha.Frete_Valor_Somado <> 0 OrElse Linha.Frete_Valor_Separado_Somado <> 0 OrElse Linha.Despesa_Acessoria <> 0 Then Controlador_Itens.Configurar_Impostos_Itens()
         Movimento_Alterado = True
         Calcula_Campos_Totalizadores(Nothing)
     End Sub

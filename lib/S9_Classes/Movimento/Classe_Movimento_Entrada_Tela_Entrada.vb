@@ -62,6 +62,33 @@ Public Class Classe_Movimento_Entrada_Tela_Entrada
         End Get
     End Property
 
+    ''' <summary>
+    ''' The freight paid apart (Com_CIF) with its payment informed and not yet written: its payment is written and each form
+    ''' becomes a payable to the carrier (Adicionar_Formas_Contas) of the freight's description and chart of accounts
+    ''' (PLANO_DE_CONTAS_FRETE_PADRAO), related to the entry's own accounts (Ordem_Financeiro_Relacao), as the accounts screen
+    ''' finds the movement of a freight account (Localiza_Movimento_Frete).
+    ''' </summary>
+    Protected Overrides Sub Gravar_Pagamento_Frete()
+        Dim Formas = _Controlador_Formas_Recebimento_Pagamento_Frete
+        If Formas Is Nothing OrElse Formas.Linha.Ordem <> 0 OrElse Linha.Frete_Valor_Separado_Somado = 0 OrElse
+           Linha.Tipo_Recebimento_Frete_Enum <> Tipo_Recebimento_Frete.Com_CIF Then Exit Sub
+        Formas.Confirmar_Recebimento(False)
+        Dim Data = If(Formas.Linha.Data, Date.Today)
+        Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID), Transacao = Contexto.Database.BeginTransaction()
+            Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Add(Formas.Linha)
+            Contexto.SaveChanges()
+            For Each Conta In Formas.Adicionar_Formas_Contas(Contexto, Linha.Frete_Descricao_Conta, Linha.Ordem_Filial, Configuracoes_Movimento.PLANO_DE_CONTAS_FRETE_PADRAO,
+                                                           0, 0, Data, Financeiro.Tela_De_Origem.A_Pagar_Manual)
+                Conta.Ordem_Financeiro_Relacao = Linha.Ordem_Financeiro
+            Next
+            Contexto.SaveChanges()
+            Formas.Gravar_Lancamentos(Contexto, Formas.Linha.Ordem_Cli_For, Linha.Ordem_Filial, Data, Linha.Frete_Descricao_Conta)
+            Contexto.SaveChanges()
+            Transacao.Commit()
+        End Using
+        Formas.Ocorreu_Alteracao = False
+    End Sub
+
     Public Overrides ReadOnly Property Entrada_Saida_Enum As Tipos_Operacao
         Get
             Return Tipos_Operacao.Entrada
@@ -146,6 +173,7 @@ Public Class Classe_Movimento_Entrada_Tela_Entrada
         Set(value As Movimento)
             MyBase.Linha = value
             _Nota_Terceiro = Nothing
+            _Controlador_Formas_Recebimento_Pagamento_Frete = Nothing
             Envia_Propriedade_Alterada("Nota_Terceiro")
         End Set
     End Property

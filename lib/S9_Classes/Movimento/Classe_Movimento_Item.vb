@@ -321,7 +321,7 @@ Public MustInherit Class Classe_Movimento_Item
     End Sub
 
     ''' <summary>
-    ''' Sets the products' ICMS once the movement's freight or accessory expenses changed: each is
+    ''' Sets the products' ICMS once the movement's freight (with the invoice or paid apart) or accessory expenses changed: each is
     ''' shared among the products in proportion to their totals (Ratear), becomes the product's own
     ''' freight and expenses (the note's vFrete and vOutro) and joins its ICMS base; the ICMS value is
     ''' the base times the item's ICMS percentage.
@@ -330,7 +330,7 @@ Public MustInherit Class Classe_Movimento_Item
         Dim Produtos = Lista_Produtos_Sem_Excluidos
         Dim Movimento = If(Controlador_Movimento Is Nothing, Nothing, Controlador_Movimento.Linha)
         Dim Totais = Produtos.Select(Function(I) I.Preco_Total_Com_Desconto).ToList()
-        Dim Fretes = Classe_Movimento_Descontos_Sobre_Itens.Ratear(Totais, If(Movimento Is Nothing, 0D, Movimento.Frete_Valor_Somado))
+        Dim Fretes = Classe_Movimento_Descontos_Sobre_Itens.Ratear(Totais, If(Movimento Is Nothing, 0D, Movimento.Frete_Valor_Somado + Movimento.Frete_Valor_Separado_Somado))
         Dim Despesas = Classe_Movimento_Descontos_Sobre_Itens.Ratear(Totais, If(Movimento Is Nothing, 0D, Movimento.Despesa_Acessoria))
         For i = 0 To Produtos.Count - 1
             Produtos(i).Linha_Banco_Dados.Frete_Valor = Fretes(i)
