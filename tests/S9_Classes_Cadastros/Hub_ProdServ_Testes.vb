@@ -110,9 +110,12 @@ Public Class Hub_ProdServ_Testes
                         New Prod_Serv With {.Ordem = 3, .Tipo = "", .Controla_Estoque = 1}, New Prod_Serv With {.Ordem = 4, .Tipo = "V", .Controla_Estoque = 1},
                         New Prod_Serv With {.Ordem = 5, .Tipo = "", .Controla_Estoque = 1}}.AsQueryable()
         Dim Fornecedores = {New Prod_Serv_Fornecedores With {.Ordem_Prod_Serv = 5, .Ordem_Cli_For = 9}}.AsQueryable()
+        ' The data panel's "Normal" is the kind the count's keyboard and file reader take as normal.
+        Dim Normal = XElement.Parse(Campos_Ligados_Testes.Fonte("UC_Contagem_Dados.xaml")).Descendants().Single(Function(E) E.Name.LocalName = "ComboBoxItem" AndAlso E.Value = "Normal").Attribute("Tag").Value
+        Assert.Equal(S9_Ambiente.Enumerador.Tipos_Prod_Serv.Normal, JaltaRio_Funcoes.Ex_Enumeradores.Ler_Item(Of S9_Ambiente.Enumerador.Tipos_Prod_Serv)(Normal))
         Assert.Equal({1}, Classe_Contagem_Estoque.Produtos_Da_Contagem(Produtos, Fornecedores, New Contagem_Estoque With {.Tipo_Produtos = "G"}).Select(Function(P) P.Ordem).ToArray())
-        Assert.Equal({3, 5}, Classe_Contagem_Estoque.Produtos_Da_Contagem(Produtos, Fornecedores, New Contagem_Estoque With {.Tipo_Produtos = "12"}).Select(Function(P) P.Ordem).ToArray())
-        Assert.Equal({5}, Classe_Contagem_Estoque.Produtos_Da_Contagem(Produtos, Fornecedores, New Contagem_Estoque With {.Tipo_Produtos = "12", .Ordem_Fornecedor = 9}).Select(Function(P) P.Ordem).ToArray())
+        Assert.Equal({3, 5}, Classe_Contagem_Estoque.Produtos_Da_Contagem(Produtos, Fornecedores, New Contagem_Estoque With {.Tipo_Produtos = Normal}).Select(Function(P) P.Ordem).ToArray())
+        Assert.Equal({5}, Classe_Contagem_Estoque.Produtos_Da_Contagem(Produtos, Fornecedores, New Contagem_Estoque With {.Tipo_Produtos = Normal, .Ordem_Fornecedor = 9}).Select(Function(P) P.Ordem).ToArray())
     End Sub
 
     ''' <summary>
