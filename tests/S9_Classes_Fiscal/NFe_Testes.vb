@@ -466,6 +466,44 @@ Public Class NFe_Testes
     End Sub
 
     ''' <summary>
+    ''' A sale to RJ (CST 20, 12 %, base reduced by 30 %) of P3 2 x 50,00 with 10,00 off its products' total, as the discount
+    ''' screen gives it: the item's ICMS base and the note's vBC are 90,00 reduced, 63,00, beside the note's vDesc 10,00.
+    ''' </summary>
+    <Fact>
+    Public Sub Desconto_No_Total_Sai_Da_Base_Do_ICMS_Do_Item_E_Da_Nota()
+        Dim Classe As New View_Classe_Imposto_Operacao With {.Ordem_Classe_Imposto = 4, .Ordem_Operacao = 1, .Estados = "RJ", .Ordem_CFOP_Prod_NF = 11,
+            .ICMS_CST_CSOSN = "20", .ICMS_Calcula_Norm = 1D, .ICMS_Percentual_Norm = 12D, .ICMS_Norm_Percentual_Base_Reduzida = 30D, .PIS_COFINS_CST = "01"}
+        Dim Linhas = Cadastros_Venda()
+        Linhas("Prod_Serv") = {New Prod_Serv With {.Ordem = 3, .Codigo = "P3", .Ordem_Classe_Imposto_Saida = 4}}
+        Linhas("View_Classe_Imposto_Operacao") = {Classe}
+        Linhas("Cli_For") = {New Cli_For With {.Ordem = 6, .Estado = "RJ"}}
+        Dim Venda As Classe_Movimento_Saida_Tela_Saida = Nothing
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                S9_Ambiente.Ambiente.Filial_Atual.Instancia = New Filiais With {.Ordem = 3, .UF = "SP"}
+                Venda = New Classe_Movimento_Saida_Tela_Saida
+                Venda.Nova_Linha()
+                Venda.Controlador_Operacoes.Acha1_Movimento_Ordem(1)
+                Venda.Inicia_Cli_For(6)
+                Venda.Controlador_Itens.Nova_Linha()
+                Assert.True(Venda.Controlador_Itens.Linha.Acha_Produto("P3"))
+                Venda.Controlador_Itens.Linha.Quantidade = 2D
+                Venda.Controlador_Itens.Linha.Preco_Unitario = 50D
+                Venda.Adiciona_Prod_Serv(True)
+                Venda.Descontos_Sobre_Itens.Rateia_Descontos_Acrescimos_Valor_Com_Novo_Documento(
+                    New Classe_Novos_Descontos_Acrescimos_Movimento(False) With {.Preco_Total_Prod_Original = 100D, .Novo_Desc_Acr_Valor_Prod = 10D})
+                Venda.Aplica_Desconto()
+            End Sub, Linhas)
+        Dim Item = Venda.Controlador_Itens.Lista.Single().Linha_Banco_Dados
+        Assert.Equal({63D, 7.56D}, {Item.ICMS_Normal_Base, Item.ICMS_Normal_Valor})
+        Dim N As XNamespace = Namespace_NFe
+        Dim Nota = Montar_XML_NFe(New View_Movimento_Resumo_NFe With {.Modelo = "55", .Serie = "1", .Numero = 30, .Tipo_Movimento = "S", .Data_Emissao = New Date(2026, 12, 1)},
+            "SP", "12345678000195", "Loja", "", Nothing, {Item}, "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, False,
+            Function(I) New Dados_Fiscais_Item With {.NCM = "96081000", .Classe_Imposto = Classe}, Dados:=New Dados_Nota With {.Movimento = Venda.Linha})
+        Assert.Equal({"10.00", "63.00"}, {Nota.Descendants(N + "vDesc").First().Value, Nota.Descendants(N + "ICMS20").Single().Element(N + "vBC").Value})
+    End Sub
+
+    ''' <summary>
     ''' A sale to C2 (RJ, where P1's class has no operation: 001's own CFOP 5101), then on the same controller a new sale
     ''' with no customer: its P1 takes the class of the branch's state (SP: 5102, ICMS 00 at 18 %), not C2's.
     ''' </summary>

@@ -1594,12 +1594,13 @@ Public MustInherit Class Classe_Movimento
 
     ''' <summary>
     ''' Gives the movement the new discount (or surcharge) of the discount screen, for products,
-    ''' services and the whole, and totals it again.
+    ''' services and the whole, gives its products the ICMS base less their share of it and totals it again.
     ''' </summary>
     Public Sub Aplica_Desconto()
         Dim Novo = Descontos_Sobre_Itens.Novo
         If Novo Is Nothing Then Exit Sub
         Aplicar_Desconto_Acrescimo(Linha, Novo)
+        Controlador_Itens.Configurar_Impostos_Itens()
         Calcula_Campos_Totalizadores(Nothing)
         Movimento_Alterado = True
     End Sub

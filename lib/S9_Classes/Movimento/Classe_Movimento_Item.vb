@@ -323,7 +323,8 @@ Public MustInherit Class Classe_Movimento_Item
     ''' <summary>
     ''' Sets the products' ICMS once the movement's freight or accessory expenses changed: each is
     ''' shared among the products in proportion to their totals (Ratear), becomes the product's own
-    ''' freight and expenses (the note's vFrete and vOutro) and joins its ICMS base; the ICMS value is
+    ''' freight and expenses (the note's vFrete and vOutro) and joins its ICMS base, from which the item's share of the
+    ''' movement's discount on the total (Descontos_Itens, as the note gives it) is taken out; the ICMS value is
     ''' the base times the item's ICMS percentage.
     ''' </summary>
     Public Sub Configurar_Impostos_Itens()
@@ -332,10 +333,12 @@ Public MustInherit Class Classe_Movimento_Item
         Dim Totais = Produtos.Select(Function(I) I.Preco_Total_Com_Desconto).ToList()
         Dim Fretes = Classe_Movimento_Descontos_Sobre_Itens.Ratear(Totais, If(Movimento Is Nothing, 0D, Movimento.Frete_Valor_Somado))
         Dim Despesas = Classe_Movimento_Descontos_Sobre_Itens.Ratear(Totais, If(Movimento Is Nothing, 0D, Movimento.Despesa_Acessoria))
+        Dim Descontos = Classe_Movimento_Descontos_Sobre_Itens.Descontos_Itens(If(Movimento, New Movimento), Lista_Sem_Excluidos.Select(Function(I) I.Linha_Banco_Dados).ToList())
         For i = 0 To Produtos.Count - 1
             Produtos(i).Linha_Banco_Dados.Frete_Valor = Fretes(i)
             Produtos(i).Linha_Banco_Dados.Despesa_Acessoria = Despesas(i)
-            Produtos(i).Configura_ICMS_Normal(Totais(i) + Fretes(i) + Despesas(i))
+            Dim Desconto_Total = Descontos(Produtos(i).Linha_Banco_Dados) - Produtos(i).Linha_Banco_Dados.Desconto_Valor
+            Produtos(i).Configura_ICMS_Normal(Totais(i) - Desconto_Total + Fretes(i) + Despesas(i))
         Next
     End Sub
 #End Region
