@@ -463,6 +463,9 @@ Public Class NFe_Testes
         Assert.Equal({"1.65", "7.60"}, {"vPIS", "vCOFINS"}.Select(Function(V) Notas(0).Descendants(N + V).First().Value))
         Dim ICMS20 = Notas(1).Descendants(N + "ICMS20").Single()
         Assert.Equal({"2", "30.00", "70.00", "8.40"}, {"orig", "pRedBC", "vBC", "vICMS"}.Select(Function(V) ICMS20.Element(N + V).Value))
+        Dim CFe = XDocument.Parse(Classe_Movimento_SAT.Montar_XML_CFe(New Movimento, {Itens(1)}, Function(Item) New Dados_Fiscais_Item With {.NCM = "96081000", .Classe_Imposto = Classes(1)},
+                                                                 "", "", "1", "", "", {New KeyValuePair(Of String, Decimal)("01", 100D)}))
+        Assert.Equal("8.40", CFe.Descendants("pICMS").First().Value)
     End Sub
 
     ''' <summary>

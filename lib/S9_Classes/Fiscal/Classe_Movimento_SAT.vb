@@ -182,7 +182,9 @@ Public Class Classe_Movimento_SAT
                 ICMS = New XElement(If(CST = "900", "ICMSSN900", "ICMSSN102"), New XElement("Orig", Item.Origem_Mercadoria), New XElement("CSOSN", CST))
                 If CST = "900" Then ICMS.Add(New XElement("pICMS", Texto4(Item.ICMS_Normal_Percentual)))
             ElseIf {"00", "20", "90"}.Contains(CST) Then
-                ICMS = New XElement("ICMS00", New XElement("Orig", Item.Origem_Mercadoria), New XElement("CST", CST), New XElement("pICMS", Texto4(Item.ICMS_Normal_Percentual)))
+                ' The SAT takes the item's whole value as the base: a reduced base (CST 20) goes as the rate it leaves.
+                Dim Percentual = If(CST = "20" AndAlso Classe IsNot Nothing, Item.ICMS_Normal_Percentual * (1D - Classe.ICMS_Norm_Percentual_Base_Reduzida / 100D), Item.ICMS_Normal_Percentual)
+                ICMS = New XElement("ICMS00", New XElement("Orig", Item.Origem_Mercadoria), New XElement("CST", CST), New XElement("pICMS", Texto4(Percentual)))
             Else
                 ICMS = New XElement("ICMS40", New XElement("Orig", Item.Origem_Mercadoria), New XElement("CST", CST))
             End If
