@@ -470,7 +470,8 @@ Public Class NFe_Testes
 
     ''' <summary>
     ''' A sale to RJ (CST 20, 12 %, base reduced by 30 %) of P3 2 x 50,00 with 10,00 off its products' total, as the discount
-    ''' screen gives it: the item's ICMS base and the note's vBC are 90,00 reduced, 63,00, beside the note's vDesc 10,00.
+    ''' screen gives it: the item's ICMS base and the note's vBC are 90,00 reduced, 63,00, beside the note's vDesc 10,00; read again
+    ''' and given 20,00 off, 80,00 reduced.
     ''' </summary>
     <Fact>
     Public Sub Desconto_No_Total_Sai_Da_Base_Do_ICMS_Do_Item_E_Da_Nota()
@@ -504,6 +505,16 @@ Public Class NFe_Testes
             "SP", "12345678000195", "Loja", "", Nothing, {Item}, "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, False,
             Function(I) New Dados_Fiscais_Item With {.NCM = "96081000", .Classe_Imposto = Classe}, Dados:=New Dados_Nota With {.Movimento = Venda.Linha})
         Assert.Equal({"10.00", "63.00"}, {Nota.Descendants(N + "vDesc").First().Value, Nota.Descendants(N + "ICMS20").Single().Element(N + "vBC").Value})
+        ' Read again (the checkout's sale), 20,00 off: the base keeps the class's reduction, 80,00 reduced.
+        Linhas("View_Movimento_Prod_Serv") = {Item}
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Venda.Controlador_Itens.Pesquisar()
+                Venda.Descontos_Sobre_Itens.Rateia_Descontos_Acrescimos_Valor_Com_Novo_Documento(
+                    New Classe_Novos_Descontos_Acrescimos_Movimento(False) With {.Preco_Total_Prod_Original = 100D, .Novo_Desc_Acr_Valor_Prod = 20D})
+                Venda.Aplica_Desconto()
+            End Sub, Linhas)
+        Assert.Equal(56D, Venda.Controlador_Itens.Lista.Single().Linha_Banco_Dados.ICMS_Normal_Base)
     End Sub
 
     ''' <summary>

@@ -369,6 +369,13 @@ Public MustInherit Class Classe_Movimento_Item
             Item.Preco_Unitario_Original = Linha_Item.Preco_Unitario
             _Lista.Add(Item)
         Next
+        ' A product read keeps the part of its value its ICMS base was written with (its class's reduction), for Configurar_Impostos_Itens.
+        Dim Descontos = Classe_Movimento_Descontos_Sobre_Itens.Descontos_Itens(If(_Controlador_Movimento.Linha, New Movimento), Lista_Sem_Excluidos.Select(Function(I) I.Linha_Banco_Dados).ToList())
+        For Each Item In Lista_Produtos_Sem_Excluidos
+            Dim L = Item.Linha_Banco_Dados
+            Dim Valor = L.Preco_Total_Com_Desconto - Descontos(L) + L.Desconto_Valor + L.Frete_Valor + L.Despesa_Acessoria
+            If Valor <> 0 Then Item._Parte_Base_ICMS = L.ICMS_Normal_Base / Valor
+        Next
         _Qtde_Original_Itens = _Lista.Count
         Linha = Nothing
         Avisar_Lista_Alterada()

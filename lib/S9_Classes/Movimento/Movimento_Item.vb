@@ -534,8 +534,8 @@ Public Class Movimento_Item
         End With
     End Sub
 
-    ''' <summary>The part of the value the item's ICMS base keeps (its class's reduction taken out; 0 when the class does not calculate it).</summary>
-    Private _Parte_Base_ICMS As Decimal = 1D
+    ''' <summary>The part of the value the item's ICMS base keeps (its class's reduction taken out; 0 when the class does not calculate it; of an item read, as its base was written).</summary>
+    Friend _Parte_Base_ICMS As Decimal = 1D
 
     ''' <summary>Gives the item the ICMS base of the value given and its ICMS value: the base times the item's ICMS rate.</summary>
     Friend Sub Configura_ICMS_Normal(Base As Decimal)
