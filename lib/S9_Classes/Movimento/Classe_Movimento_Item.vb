@@ -323,7 +323,8 @@ Public MustInherit Class Classe_Movimento_Item
     ''' <summary>
     ''' Sets the products' ICMS once the movement's freight (with the invoice or paid apart) or accessory expenses changed: each is
     ''' shared among the products in proportion to their totals (Ratear), becomes the product's own
-    ''' freight and expenses (the note's vFrete and vOutro) and joins its ICMS base; the ICMS value is
+    ''' freight and expenses (the note's vFrete and vOutro) and joins its ICMS base, from which the item's share of the
+    ''' movement's discount on the total (Descontos_Itens, as the note gives it) is taken out; the ICMS value is
     ''' the base times the item's ICMS percentage.
     ''' </summary>
     Public Sub Configurar_Impostos_Itens()
@@ -332,10 +333,12 @@ Public MustInherit Class Classe_Movimento_Item
         Dim Totais = Produtos.Select(Function(I) I.Preco_Total_Com_Desconto).ToList()
         Dim Fretes = Classe_Movimento_Descontos_Sobre_Itens.Ratear(Totais, If(Movimento Is Nothing, 0D, Movimento.Frete_Valor_Somado + Movimento.Frete_Valor_Separado_Somado))
         Dim Despesas = Classe_Movimento_Descontos_Sobre_Itens.Ratear(Totais, If(Movimento Is Nothing, 0D, Movimento.Despesa_Acessoria))
+        Dim Descontos = Classe_Movimento_Descontos_Sobre_Itens.Descontos_Itens(If(Movimento, New Movimento), Lista_Sem_Excluidos.Select(Function(I) I.Linha_Banco_Dados).ToList())
         For i = 0 To Produtos.Count - 1
             Produtos(i).Linha_Banco_Dados.Frete_Valor = Fretes(i)
             Produtos(i).Linha_Banco_Dados.Despesa_Acessoria = Despesas(i)
-            Produtos(i).Configura_ICMS_Normal(Totais(i) + Fretes(i) + Despesas(i))
+            Dim Desconto_Total = Descontos(Produtos(i).Linha_Banco_Dados) - Produtos(i).Linha_Banco_Dados.Desconto_Valor
+            Produtos(i).Configura_ICMS_Normal(Totais(i) - Desconto_Total + Fretes(i) + Despesas(i))
         Next
     End Sub
 #End Region
@@ -365,6 +368,13 @@ Public MustInherit Class Classe_Movimento_Item
             Item.Linha_Banco_Dados = Linha_Item
             Item.Preco_Unitario_Original = Linha_Item.Preco_Unitario
             _Lista.Add(Item)
+        Next
+        ' A product read keeps the part of its value its ICMS base was written with (its class's reduction), for Configurar_Impostos_Itens.
+        Dim Descontos = Classe_Movimento_Descontos_Sobre_Itens.Descontos_Itens(If(_Controlador_Movimento.Linha, New Movimento), Lista_Sem_Excluidos.Select(Function(I) I.Linha_Banco_Dados).ToList())
+        For Each Item In Lista_Produtos_Sem_Excluidos
+            Dim L = Item.Linha_Banco_Dados
+            Dim Valor = L.Preco_Total_Com_Desconto - Descontos(L) + L.Desconto_Valor + L.Frete_Valor + L.Despesa_Acessoria
+            If Valor <> 0 Then Item._Parte_Base_ICMS = L.ICMS_Normal_Base / Valor
         Next
         _Qtde_Original_Itens = _Lista.Count
         Linha = Nothing
