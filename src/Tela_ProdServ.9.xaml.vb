@@ -274,7 +274,7 @@ Partial Public Class Tela_ProdServ
 
         Public Sub ConcludeEditing()
             ' The second argument is True when the value was not changed.
-            Screen.Conclui_Edicao(Value, OriginalValue = Value)
+            Screen.Conclui_Edicao(Value, Equals(OriginalValue, Value))
             ' With Ordem 0, focus returns through Setar_Foco, and only on the first tab.
             ' Otherwise it moves to the next control.
             If Screen.Controlador_Produtos.Linha.Ordem = 0 Then
