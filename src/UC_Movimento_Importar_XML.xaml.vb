@@ -608,7 +608,7 @@ Public Class UC_Movimento_Importar_XML
                 'Se achou Grade, não faz nada
             Case Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Grade)
 
-            Case Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Produto)
+            Case Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Edicao)
 
                 Tela_Edicao(_Controlador, Prod_Serv, _Controlador.Selecionado.Linha_Banco_Dados.Codigo, _Elemento)
 
@@ -771,10 +771,10 @@ Public Class UC_Movimento_Importar_XML
 
             'Verifica se encontrou alguma exceção de achar as grades do produto
         Catch ex_Codigo_Incompleto_Edicao As Excecoes.Movimento.Codigo_Incompleto_Edicao
-            ' An incomplete edition code still pairs the product, typed as Produto and keeping the
+            ' An incomplete edition code still pairs the product, typed as Edicao and keeping the
             ' typed text as its code. The user can then choose the edition with the type button or
             ' the Up key.
-            Adiciona_Novo_Item(_Controlador, ex_Codigo_Incompleto_Edicao.Ordem_Prod_Serv, Texto_Produto, ex_Codigo_Incompleto_Edicao.Nome_Prod_Serv, Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Produto))
+            Adiciona_Novo_Item(_Controlador, ex_Codigo_Incompleto_Edicao.Ordem_Prod_Serv, Texto_Produto, ex_Codigo_Incompleto_Edicao.Nome_Prod_Serv, Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Edicao))
             _Controlador.Selecionado.Mensagem_Atencao = ex_Codigo_Incompleto_Edicao.Message
             ' The dialog below takes focus from the text box. Without this flag that LostFocus
             ' would run Pesquisa_Produto again and raise the same exception.
@@ -809,7 +809,7 @@ Public Class UC_Movimento_Importar_XML
             'Pega o controlador do elemento
             _Controlador = CType(_Elemento.DataContext, Classe_View_Movimento_Prod_Serv_Importacao_Xml)
 
-            ' Up on a Grade or Produto row opens the variant or edition picker instead of moving
+            ' Up on a Grade or Edicao row opens the variant or edition picker instead of moving
             ' the selection. e.Handled stops the grid from also moving. Other types keep normal
             ' navigation.
             If e.Key = Key.Up Then
@@ -826,7 +826,7 @@ Public Class UC_Movimento_Importar_XML
                     Tela_Grade(_Controlador, Prod_Serv, _Elemento.Text, _Elemento)
 
 
-                ElseIf Drive.Tipo = Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Produto) Then
+                ElseIf Drive.Tipo = Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Edicao) Then
 
                     _Buscando_Prod_Serv = True
                     e.Handled = True
@@ -908,9 +908,9 @@ Public Class UC_Movimento_Importar_XML
 
         Classe.Seta_Selecionado_Item_Numero_Ou_Primeiro(0)
 
-        ' A Produto still needs an edition, so the edition picker opens and the flag stays set
+        ' An Edicao product still needs an edition, so the edition picker opens and the flag stays set
         ' until it resolves. Other types are paired directly with no colour, size or edition.
-        If Prod_Serv.Tipo = Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Produto) Then
+        If Prod_Serv.Tipo = Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Edicao) Then
             Tela_Edicao(Classe, Prod_Serv, Prod_Serv.Codigo, Datagrid_Produtos_Encontrados)
         Else
             Adiciona_Novo_Item(Classe, Prod_Serv.Ordem, Prod_Serv.Codigo, Prod_Serv.Nome, Prod_Serv.Tipo, 0, "", "", 0, "", "", 0, "", "", Prod_Serv.Qtde_Fracionada_Casas_Decimais)
@@ -1035,10 +1035,10 @@ Public Class UC_Movimento_Importar_XML
         Dim Tela_edição As New Tela_Busca_Produtos_Edicao(Tela_Raiz, Tela_Em_Si, Datagrid_Produtos_Encontrados, Texto_Pesquisa, Datagrid_Produtos_Encontrados, Ambiente.Estilo_Borda_Fundo_Modulos.Movimento)
 
         ' A Nothing selection leaves the row unchanged and the flag set until Fechou_Janela. A
-        ' chosen edition pairs the product as type Produto, using the full edition code.
+        ' chosen edition pairs the product as type Edicao, using the full edition code.
         AddHandler Tela_edição.Selecionou_Edicao, Sub(View)
                                                       If View IsNot Nothing Then
-                                                          Adiciona_Novo_Item(Classe, Prod_Serv.Ordem, Prod_Serv.Codigo, Prod_Serv.Nome, Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Produto), 0, "", "", 0, "", "", View.Ordem, View.Codigo_Edicao_Completo, View.Nome)
+                                                          Adiciona_Novo_Item(Classe, Prod_Serv.Ordem, Prod_Serv.Codigo, Prod_Serv.Nome, Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Edicao), 0, "", "", 0, "", "", View.Ordem, View.Codigo_Edicao_Completo, View.Nome)
                                                           _Buscando_Prod_Serv = False
                                                       End If
                                                   End Sub

@@ -156,7 +156,7 @@ Public Class UC_Movimento_Prod_Serv_Cabecalho_Transferencia
             If Ambiente.Seguranca.Habilita_Corporate Then
                 ' With a size and a colour, the block can come from the product or from that
                 ' single grid entry. Otherwise only the product-level flag is checked.
-                If Item.Tipo = Tipos_Prod_Serv.Produto.Ler_Codigo AndAlso Item.Ordem_Tamanho <> 0 AndAlso Item.Ordem_Cor <> 0 Then
+                If Item.Tipo = Tipos_Prod_Serv.Grade.Ler_Codigo AndAlso Item.Ordem_Tamanho <> 0 AndAlso Item.Ordem_Cor <> 0 Then
                     If (From Produto In Db.Set(Of Prod_Serv)()
                         Join grade In Db.Set(Of Prod_Serv_Grade)()
                         On Produto.Ordem Equals grade.Ordem_Prod_Serv

@@ -87,13 +87,13 @@ Partial Public Class UC_ProdServ_Busca_Avancada_Botoes_Adicionais
             Exit Sub
         End If
 
-        ' Disabled to stop a second order screen opening. On the product path it is re-enabled
+        ' Disabled to stop a second order screen opening. On the grade path it is re-enabled
         ' when the grid chooser window closes.
         Encomenda.IsEnabled = False
 
-        ' Products pick a specific grid entry first, and that entry's code is passed on. Other
+        ' Grade products pick a specific grid entry first, and that entry's code is passed on. Other
         ' types go straight to the order screen with the item's own code.
-        If Tela_Pai.Item_Selecionado.Linha_Banco_Dados.Tipo = Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Produto) Then
+        If Tela_Pai.Item_Selecionado.Linha_Banco_Dados.Tipo = Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Grade) Then
             Dim Grade_Produtos As New Tela_Busca_Produtos_Grade(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Encomenda, Tela_Pai.Item_Selecionado.Linha_Banco_Dados.Codigo)
 
             AddHandler Grade_Produtos.Selecionou_Grade, Sub(Grade_Selecionada)

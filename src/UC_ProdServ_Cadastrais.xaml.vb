@@ -415,10 +415,10 @@ Public Class FractionalStockScreen
         If _Item_Selecionado Is Nothing Then Exit Sub
 
         'Mostra ou oculta a coluna Estoque Minimo / Ideal do Estoque
-        _Tela_Pai._UC_Estoque.Lista_Estoque_Min_Ideal_Coluna_Tamanho.Visibility = If(_Item_Selecionado.Codigo = Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Produto), Visibility.Visible, Visibility.Collapsed)
+        _Tela_Pai._UC_Estoque.Lista_Estoque_Min_Ideal_Coluna_Tamanho.Visibility = If(_Item_Selecionado.Codigo = Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Grade), Visibility.Visible, Visibility.Collapsed)
 
         'Mostra ou oculta coluna de Cores no Estoque
-        _Tela_Pai._UC_Estoque.Lista_Estoque_Min_Ideal_Coluna_Cor.Visibility = If(_Item_Selecionado.Codigo = Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Produto), Visibility.Visible, Visibility.Collapsed)
+        _Tela_Pai._UC_Estoque.Lista_Estoque_Min_Ideal_Coluna_Cor.Visibility = If(_Item_Selecionado.Codigo = Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Grade), Visibility.Visible, Visibility.Collapsed)
 
         'Esconde campos que não devem ser exibidos para o tipo Serviço
         _Tela_Pai.Exibe_Oculta_Campos_Tipo(_Controlador.Linha.Tipo = "V")
