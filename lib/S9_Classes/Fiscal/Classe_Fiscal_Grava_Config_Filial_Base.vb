@@ -14,7 +14,17 @@ Public MustInherit Class Classe_Fiscal_Grava_Config_Filial_Base
 
     Private _Detalhe_Filial As Detalhes_Sub_Tabela(Of Filiais)
 
+    Private _Estado As Estados
+
+    ''' <summary>The state (UF) of the installation, shown in the screen's state box.</summary>
     Public Property Estado As Estados
+        Get
+            Return _Estado
+        End Get
+        Set(value As Estados)
+            SetProperty(_Estado, value)
+        End Set
+    End Property
 
     ''' <summary>The branch of the installation.</summary>
     Public ReadOnly Property Detalhe_Filial As Detalhes_Sub_Tabela(Of Filiais)

@@ -243,9 +243,9 @@ Public Class Impressora_Fiscal
         IO.File.WriteAllLines(Caminho, Linhas)
     End Sub
 
-    ''' <summary>The printer's serial number (it tells no maker, model or state).</summary>
+    ''' <summary>The printer's serial number and the state it was fiscalised in, its branch's (it tells no maker or model).</summary>
     Public Function Dados_Configuracao() As Dados_Resposta_ECF Implements IImpressorasFiscais.Dados_Configuracao
-        Return New Dados_Resposta_ECF With {.Numero_Serie = _Memoria.@Numero_Serie}
+        Return New Dados_Resposta_ECF With {.Numero_Serie = _Memoria.@Numero_Serie, .Estado = CStr(Ambiente.Filial_Atual.Instancia.UF)}
     End Function
 
 End Class
