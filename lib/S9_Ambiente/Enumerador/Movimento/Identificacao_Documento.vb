@@ -1,8 +1,9 @@
 Namespace Enumerador.Movimento
 
+    ''' <summary>The fiscal document a screen works on; NFCe is 1, the value the service status screen reads as NFC-e.</summary>
     Public Enum Identificacao_Documento
-        NFCe
         NFe
+        NFCe
         Nota_Fiscal
         Desconhecido
         NFSe
