@@ -58,13 +58,13 @@ Partial Public Class Menu_Fiscal_Conteudo
             Case Linha_Clicada Is Menu_Fiscal_Arq_MF
                 Menu_Fiscal_Exibir_Tela_Com_ECF(Function() New UC_Fiscal_Rel_Arq_MF(New UC_Fiscal_Rel_Arq_MF.Tipo_Geracao With {.Titulo = "Arquivo MF",
                                                                                                                                .Borda_Externa = Ambiente.Estilo_Borda_Fundo_Modulos.Superior_Direita_Esquerda,
-                                                                                                                               .Arquivo = Enumerador.Fiscal_Tipo_Leitura_MF.MFD,
+                                                                                                                               .Arquivo = Enumerador.Fiscal_Tipo_Leitura_MF.MF,
                                                                                                                                .Tipo_Intervalo = Enumerador.Fiscal_Intervalo_Geracao_Arquivos.COO}), Enumerador.Estados.EMITINDO_RZ)
 
             Case Linha_Clicada Is Menu_Fiscal_Arq_MFD
                 Menu_Fiscal_Exibir_Tela_Com_ECF(Function() New UC_Fiscal_Rel_Arq_MF(New UC_Fiscal_Rel_Arq_MF.Tipo_Geracao With {.Titulo = "Arquivo MFD",
                                                                                                                                .Borda_Externa = Ambiente.Estilo_Borda_Fundo_Modulos.Superior_Direita_Esquerda,
-                                                                                                                               .Arquivo = Enumerador.Fiscal_Tipo_Leitura_MF.MF,
+                                                                                                                               .Arquivo = Enumerador.Fiscal_Tipo_Leitura_MF.MFD,
                                                                                                                                .Tipo_Intervalo = Enumerador.Fiscal_Intervalo_Geracao_Arquivos.COO}), Enumerador.Estados.EMITINDO_RZ)
 
             Case Linha_Clicada Is Menu_Fiscal_Arq_AC
