@@ -86,6 +86,7 @@ Public Class Tela_Operacoes_Configuracoes
         Catch ex As Exception
             ' On failure the checker is not restarted, so the changes stay pending and can be
             ' saved again.
+            e.Ocorreu_Erro = True
             S9_Funcoes.Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", S9_Funcoes.Tamanhos_Dialogo_Modal.Medio, Nothing, Me.B_Voltar, Nothing, "", TextAlignment.Center, False, True, False)
         End Try
 
