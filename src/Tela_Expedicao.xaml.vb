@@ -55,6 +55,9 @@ Partial Public Class DockedScreen2
         Me.DataContext = Controlador
         AddHandler Campo_Insere_Lote.Clicou_Lupa, AddressOf Campo_Insere_Lote_Clicou_Lupa
         AddHandler Campo_Insere_Serie.Clicou_Lupa, AddressOf Campo_Insere_Serie_Clicou_Lupa
+        ' The counting modes, by their codes; the screen opens counting by product.
+        Informar_Teclado_Leitor.Lista = Ex_Enumeradores.Listar(Of Enumerador.Teclado_Leitor_Contagem)(Nothing)
+        Informar_Teclado_Leitor.SelectedIndex = 0
     End Sub
 
 #Region "Métodos Privados"

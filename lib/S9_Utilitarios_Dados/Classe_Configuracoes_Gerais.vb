@@ -59,8 +59,10 @@ Public Class Classe_Configuracoes_Gerais
         End Get
     End Property
 
-    ''' <summary>Writes every setting.</summary>
+    ''' <summary>Writes every setting; a minimum version or a maximum price table ticked needs its value.</summary>
     Public Sub Gravar()
+        If VERSAO_MINIMA AndAlso String.IsNullOrWhiteSpace(VERSAO) Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Versão")
+        If TABELA_PRECO_MAXIMO AndAlso ORDEM_TABELA_PRECO_MAXIMO = 0 Then Throw New S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco("Tabela de Preços")
         For Each D In Detalhes()
             _Dados.Valor_Campo(D.Key) = If(D.Value.Valor_Salvar Is Nothing, Nothing, CStr(D.Value.Valor_Salvar))
         Next
@@ -114,6 +116,78 @@ Public Class Classe_Configuracoes_Gerais
         End Get
         Set(value As Boolean)
             _Dados.Valor_Campo("ATUALIZOU_CARGA_TRIBUTARIA_APOS_CONVERTER") = If(value, "1", "0")
+        End Set
+    End Property
+
+    Public Property MOSTRAR_SENHA As Boolean
+        Get
+            Return Logico("MOSTRAR_SENHA")
+        End Get
+        Set(value As Boolean)
+            _Dados.Valor_Campo("MOSTRAR_SENHA") = If(value, "1", "0")
+        End Set
+    End Property
+
+    Public Property SEM_MENSAGENS As Boolean
+        Get
+            Return Logico("SEM_MENSAGENS")
+        End Get
+        Set(value As Boolean)
+            _Dados.Valor_Campo("SEM_MENSAGENS") = If(value, "1", "0")
+        End Set
+    End Property
+
+    Public Property CORPORATE_LIBERACAO_NUVEM As Boolean
+        Get
+            Return Logico("CORPORATE_LIBERACAO_NUVEM")
+        End Get
+        Set(value As Boolean)
+            _Dados.Valor_Campo("CORPORATE_LIBERACAO_NUVEM") = If(value, "1", "0")
+        End Set
+    End Property
+
+    Public Property CORPORATE As Boolean
+        Get
+            Return Logico("CORPORATE")
+        End Get
+        Set(value As Boolean)
+            _Dados.Valor_Campo("CORPORATE") = If(value, "1", "0")
+        End Set
+    End Property
+
+    Public Property TABELA_PRECO_MAXIMO As Boolean
+        Get
+            Return Logico("TABELA_PRECO_MAXIMO")
+        End Get
+        Set(value As Boolean)
+            _Dados.Valor_Campo("TABELA_PRECO_MAXIMO") = If(value, "1", "0")
+        End Set
+    End Property
+
+    Public Property VERSAO_MINIMA As Boolean
+        Get
+            Return Logico("VERSAO_MINIMA")
+        End Get
+        Set(value As Boolean)
+            _Dados.Valor_Campo("VERSAO_MINIMA") = If(value, "1", "0")
+        End Set
+    End Property
+
+    Public Property ORDEM_TABELA_PRECO_MAXIMO As Integer
+        Get
+            Return CInt(Val(Texto("ORDEM_TABELA_PRECO_MAXIMO")))
+        End Get
+        Set(value As Integer)
+            _Dados.Valor_Campo("ORDEM_TABELA_PRECO_MAXIMO") = value
+        End Set
+    End Property
+
+    Public Property VERSAO As String
+        Get
+            Return Texto("VERSAO")
+        End Get
+        Set(value As String)
+            _Dados.Valor_Campo("VERSAO") = value
         End Set
     End Property
 

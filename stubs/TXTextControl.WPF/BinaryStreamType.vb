@@ -3,6 +3,7 @@
 Public Enum BinaryStreamType
     InternalFormat = 1
     RichTextFormat = 8
+    MSWord = 64
     AdobePDF = 512
     WordprocessingML = 4096
 End Enum

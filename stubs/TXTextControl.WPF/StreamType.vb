@@ -6,6 +6,7 @@ Public Enum StreamType
     HTMLFormat = 4
     RichTextFormat = 8
     PlainText = 16
+    MSWord = 64
     AdobePDF = 512
     WordprocessingML = 4096
 End Enum

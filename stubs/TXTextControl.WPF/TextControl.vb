@@ -113,6 +113,9 @@ Namespace WPF
                     Novo = Importacao_PDF.Para_Documento(Dados, If(Configuracao, New LoadSettings()).PDFImportSettings)
                 Case StreamType.WordprocessingML
                     Novo = Importacao_Word.Para_Documento(Dados)
+                Case StreamType.MSWord
+                    Dim Texto = Importacao_Word_97.Texto(Dados)
+                    Novo = If(Texto Is Nothing, Ler_Formato_Interno(Dados), Documento_Texto(Texto))
                 Case StreamType.InternalFormat
                     Novo = Ler_Formato_Interno(Dados)
                 Case Else

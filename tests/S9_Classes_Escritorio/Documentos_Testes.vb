@@ -9,6 +9,7 @@ Public Class Documentos_Testes
         Assert.Equal(4, Classe_Documentos.Tipo_Stream_Do_Arquivo("pagina.html"))
         Assert.Equal(512, Classe_Documentos.Tipo_Stream_Do_Arquivo("contrato.pdf"))
         Assert.Equal(4096, Classe_Documentos.Tipo_Stream_Do_Arquivo("carta.docx"))
+        Assert.Equal(64, Classe_Documentos.Tipo_Stream_Do_Arquivo("antigo.doc"))
         Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Incorreto)(Function() Classe_Documentos.Tipo_Stream_Do_Arquivo("planilha.xls"))
     End Sub
 

@@ -115,6 +115,7 @@ Public Class Classe_Documentos
             Case ".rtf" : Return 8
             Case ".txt", ".xml" : Return 16
             Case ".pdf" : Return 512
+            Case ".doc" : Return 64
             Case ".docx" : Return 4096
             Case Else
                 Throw New Campo_Incorreto("Arquivo", "O formato do arquivo '" & IO.Path.GetFileName(Arquivo) & "' não é aceito.")
