@@ -50,6 +50,9 @@ Public Class UC_Fiscal_Registros_PAF
 
     Private Sub B_Gerar_Click(sender As Object, e As RoutedEventArgs) Handles B_Gerar.Click
 
+        ' F2 comes from the box being typed in: taking its focus hands its text to the controller.
+        Me.B_Gerar.Focus()
+
         Gerar()
 
     End Sub
@@ -61,6 +64,7 @@ Public Class UC_Fiscal_Registros_PAF
     ''' </summary>
     Private Async Sub Gerar()
 
+        Me.Espera.Mostrar(Me.Tela_Raiz)
         Try
             ' Generation runs on a pool thread so the screen stays responsive, and its exceptions
             ' resurface at this Await.
@@ -86,6 +90,8 @@ Public Class UC_Fiscal_Registros_PAF
                           Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing,
                           Me.B_Gerar, Nothing, "", TextAlignment.Center, False, True, False))
 
+        Finally
+            Me.Espera.Fechar()
         End Try
 
     End Sub

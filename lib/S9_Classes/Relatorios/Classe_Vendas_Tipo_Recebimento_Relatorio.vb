@@ -62,22 +62,26 @@ Public Class Classe_Vendas_Tipo_Recebimento_Relatorio
                                                                 .Percentual = If(Total = 0, 0, Math.Round(V.Value * 100 / Total, 2))}).ToList()
     End Function
 
+    ''' <summary>The settlements of the sales of the branch Filial (and of the cash register Caixa; 0: all) of the days from Inicio to Fim.</summary>
+    Public Shared Function Recebimentos_Vendas(Contexto As S9DbContext, Filial As Integer, Caixa As Integer, Inicio As Date, Fim As Date) As List(Of Financeiro_Formas_Recebimento_Pagamento_v2)
+        Dim Primeiro = Inicio.Date, Seguinte = Fim.Date.AddDays(1)
+        Dim Saida = CStr(Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Saida))
+        Dim Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber)
+        Return (From R In Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().AsNoTracking()
+                Join M In Contexto.Set(Of Movimento)() On R.Ordem_Movimento Equals M.Ordem
+                Where M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso
+                      R.Pagar_Receber = Receber AndAlso M.Ordem_Filial = Filial AndAlso (Caixa = 0 OrElse R.Ordem_Caixa = Caixa) AndAlso
+                      R.Data >= Primeiro AndAlso R.Data < Seguinte
+                Select R).ToList()
+    End Function
+
     ''' <summary>Validates the filters and reads what the sales received; Pesquisa_Concluida follows (with the error, if any).</summary>
     Public Sub Pesquisar_Vendas_Tipo()
         Validar()
         Dim Erro As Exception = Nothing
         Try
-            Dim Filial = Ordem(Detalhe_Filial), Caixa = Ordem(Detalhe_Caixa)
-            Dim Inicio = Data_Inicial.Value.Date, Fim = Data_Final.Value.Date.AddDays(1)
-            Dim Saida = CStr(Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Saida))
-            Dim Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber)
             Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
-                Dim Recebimentos = (From R In Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().AsNoTracking()
-                                    Join M In Contexto.Set(Of Movimento)() On R.Ordem_Movimento Equals M.Ordem
-                                    Where M.Entrada_Saida = Saida AndAlso Not M.Apagado AndAlso
-                                          R.Pagar_Receber = Receber AndAlso M.Ordem_Filial = Filial AndAlso (Caixa = 0 OrElse R.Ordem_Caixa = Caixa) AndAlso
-                                          R.Data >= Inicio AndAlso R.Data < Fim
-                                    Select R).ToList()
+                Dim Recebimentos = Recebimentos_Vendas(Contexto, Ordem(Detalhe_Filial), Ordem(Detalhe_Caixa), Data_Inicial.Value, Data_Final.Value)
                 Dim Ordens = Recebimentos.Select(Function(R) R.Ordem).ToList()
                 Dim Contas = Contexto.Set(Of Financeiro_Contas)().AsNoTracking().Where(Function(C) Ordens.Contains(C.Ordem_Formas_Recebimento_Pagamento)).ToList()
                 Linhas = Totalizar(Recebimentos, Contas)
