@@ -1,4 +1,5 @@
 Imports S9_Ambiente
+Imports S9_Classe_Dados
 Imports S9_Classes
 Imports Xunit
 
@@ -25,6 +26,37 @@ Public Class Tabela_Preco_Testes
         Assert.Equal(3, Com_Preco.Linha_Banco_Dados.Ordem_Tabela_Preco)
         Assert.Equal(8D, Promocional.Preco_Unitario)
         Assert.Equal(5D, Sem_Preco.Preco_Unitario)
+    End Sub
+
+    ''' <summary>
+    ''' P1 of 40,00 on table 1 and 28,00 in a promotion of the table running in the branch: an item typed on a sale takes 28,00,
+    ''' marked promotional; a purchase's item, and the sale's next item once no promotion runs, take 40,00.
+    ''' </summary>
+    <Fact>
+    Public Sub Item_De_Venda_Digitado_Na_Promocao_Toma_O_Preco_Promocional()
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {
+            {"Prod_Serv", {New Prod_Serv With {.Ordem = 5, .Codigo = "P1", .Nome = "P1"}}},
+            {"Prod_Serv_Precos", {New Prod_Serv_Precos With {.Ordem_Prod_Serv = 5, .Ordem_Tabela_Preco = 1, .Preco = 40D}}},
+            {"Prod_Serv_Promocao", {New Prod_Serv_Promocao With {.Ordem_Prod_Serv = 5, .Ordem_Tabela_Preco = 1, .Ordem_Filial = 3, .Preco = 28D}}}}
+        Dim Digitar = Function(Movimento As Classe_Movimento) As Movimento_Item
+                          Movimento.Controlador_Itens.Inicializa_Padroes_Linha(1)
+                          Movimento.Controlador_Itens.Nova_Linha()
+                          Assert.True(Movimento.Controlador_Itens.Linha.Acha_Produto("P1"))
+                          Return Movimento.Controlador_Itens.Linha
+                      End Function
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Venda As New Classe_Movimento_Saida_Tela_Saida
+                Dim Promocional = Digitar(Venda)
+                Assert.Equal(28D, Promocional.Preco_Unitario)
+                Assert.True(Promocional.Linha_Banco_Dados.Utilizou_Preco_Promocional)
+                Dim Compra = Digitar(New Classe_Movimento_Entrada_Tela_Entrada)
+                Linhas.Remove("Prod_Serv_Promocao")
+                For Each Digitado In {Compra, Digitar(Venda)}
+                    Assert.Equal(40D, Digitado.Preco_Unitario)
+                    Assert.False(Digitado.Linha_Banco_Dados.Utilizou_Preco_Promocional)
+                Next
+            End Sub, Linhas)
     End Sub
 
     ''' <summary>

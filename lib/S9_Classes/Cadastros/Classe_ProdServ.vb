@@ -769,6 +769,7 @@ Public Class Classe_ProdServ
                                                                          (P.Data_Inicial Is Nothing OrElse P.Data_Inicial <= Hoje) AndAlso (P.Data_Final Is Nothing OrElse P.Data_Final >= Hoje)).
                                                                 OrderByDescending(Function(P) P.Ordem).Select(Function(P) CType(P.Preco, Decimal?)).FirstOrDefault()
             End If
+            Controlador_Precos.Preco_Promocional = Preco.HasValue
             If Not Preco.HasValue Then
                 Preco = Contexto.Set(Of Prod_Serv_Precos)().Where(Function(P) P.Ordem_Prod_Serv = Ordem_Prod_Serv AndAlso P.Ordem_Tabela_Preco = Ordem_Tabela_Preco).
                                                            Select(Function(P) CType(P.Preco, Decimal?)).FirstOrDefault()

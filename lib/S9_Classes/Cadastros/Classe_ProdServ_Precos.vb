@@ -20,6 +20,8 @@ Public Class Classe_ProdServ_Precos
 
     ''' <summary>The price found by Classe_ProdServ.Buscar_Preco.</summary>
     Public Property Preco_Buscado As Decimal
+    ''' <summary>Whether Preco_Buscado is a promotion's price.</summary>
+    Public Property Preco_Promocional As Boolean
 
     ''' <summary>
     ''' Lists every price table with the product's price in it (0 when it has none), each with the current branch, the

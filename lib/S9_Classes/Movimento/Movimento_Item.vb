@@ -264,7 +264,7 @@ Public Class Movimento_Item
     ''' <summary>
     ''' Makes the product of the code (the product's or its complete grade code) the item's one,
     ''' with its code, name, type (product or service) and origin and its price in the item's price table
-    ''' (as the grade typing finds it); False when none has it.
+    ''' (as the grade typing finds it; an exit's item takes a running promotion's); False when none has it.
     ''' </summary>
     Public Function Acha_Produto(Codigo As String) As Boolean
         If String.IsNullOrWhiteSpace(Codigo) Then Return False
@@ -277,9 +277,10 @@ Public Class Movimento_Item
             _Linha_Banco_Dados.Tipo = .Tipo
             _Linha_Banco_Dados.Origem_Mercadoria = .Origem
             If _Linha_Banco_Dados.Ordem_Tabela_Preco > 0 Then
-                Controlador_Prod_Serv.Buscar_Preco(.Ordem, _Linha_Banco_Dados.Ordem_Tabela_Preco)
+                Controlador_Prod_Serv.Buscar_Preco(.Ordem, _Linha_Banco_Dados.Ordem_Tabela_Preco, TypeOf Me Is Movimento_Item_Saida)
                 Preco_Unitario = Controlador_Prod_Serv.Controlador_Precos.Preco_Buscado
                 Preco_Unitario_Original = Preco_Unitario
+                _Linha_Banco_Dados.Utilizou_Preco_Promocional = Controlador_Prod_Serv.Controlador_Precos.Preco_Promocional
             End If
         End With
         Envia_Propriedade_Alterada("Linha_Banco_Dados")
