@@ -46,4 +46,28 @@ Public Class Cartoes_Movimento_Testes
             End Sub, New Dictionary(Of String, IEnumerable) From {{"Administradoras_Cartao", {New Administradoras_Cartao With {.Ordem = 3, .Tipo = "7"}}}})
     End Sub
 
+    ''' <summary>
+    ''' On one card tab (cards in general) a credit administrator, a debit one, then one with no kind: the last 20,00 in 2
+    ''' installments are 2 x 10,00 of the tab's kind, not one debit slip.
+    ''' </summary>
+    <Fact>
+    Public Sub Administradora_Sem_Tipo_Deixa_O_Tipo_Da_Aba()
+        Dim Linhas As New Dictionary(Of String, IEnumerable)
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Cartoes As New Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2(Pagar_Receber.Receber)
+                Cartoes.Detalhe_Cartao.Desabilita_Buscas = True
+                For Each Administradora In {New Administradoras_Cartao With {.Ordem = 1, .Tipo = "6"}, New Administradoras_Cartao With {.Ordem = 2, .Tipo = "7"}, New Administradoras_Cartao With {.Ordem = 3}}
+                    Linhas("Administradoras_Cartao") = {Administradora}
+                    Cartoes.Detalhe_Cartao.Valor_Salvar = Administradora.Ordem
+                    Cartoes.Valor = 20D
+                    Cartoes.Quantidade_Parcelas = 2
+                    Cartoes.Adicionar_Cartao()
+                Next
+                Dim Da_Aba = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tipos_Conta.Cartoes)
+                Assert.Equal({"6", "6", "7", Da_Aba, Da_Aba}, Cartoes.Lista_Formas_Contas.Select(Function(C) C.Tipo))
+                Assert.Equal({10D, 10D}, Cartoes.Lista_Formas_Contas.Skip(3).Select(Function(C) C.Valor))
+            End Sub, Linhas)
+    End Sub
+
 End Class

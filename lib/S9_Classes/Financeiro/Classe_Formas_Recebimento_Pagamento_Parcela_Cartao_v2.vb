@@ -24,6 +24,8 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2
 
     ''' <summary>The kind the slips are entered as (credit, debit, voucher card, or cards in general).</summary>
     Public Property Tipo_Conta As Tipos_Conta = Tipos_Conta.Cartoes
+    ''' <summary>The kind the screen gave the slips (Tipo_Conta before any administrator's), kept for an administrator with none.</summary>
+    Private _Tipo_Conta_Tela As Tipos_Conta?
     Public Property Cartoes_Maxima_Parcelas As Integer = 12
     Public Property Permite_Cartao_Credito As Boolean = True
     Public Property Permite_Cartao_Debito As Boolean = True
@@ -46,7 +48,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2
         AddHandler Detalhe_Cartao.Valor_SalvarChanged, AddressOf Carregar_Faixas
     End Sub
 
-    ''' <summary>Reads the branch ranges of the administrator chosen; unless the screen fixes the kind, the slips take his kind of card (Tipo), when he has one.</summary>
+    ''' <summary>Reads the branch ranges of the administrator chosen; unless the screen fixes the kind, the slips take his kind of card (Tipo), or the screen's when he has none.</summary>
     Private Sub Carregar_Faixas()
         Dim Administradora = CInt(Val(If(Detalhe_Cartao.Valor_Salvar, 0)))
         If Administradora = 0 OrElse String.IsNullOrWhiteSpace(Conexao) Then
@@ -57,7 +59,8 @@ Public Class Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2
             Faixas_Cartao = Contexto.Set(Of Administradoras_Cartao_Filial_Conta)().Where(Function(F) F.Ordem_Administradora_Cartao = Administradora).ToList()
             If Not Fixar_Tipo_Cartao Then
                 Dim Tipo = Contexto.Set(Of Administradoras_Cartao)().Where(Function(A) A.Ordem = Administradora).Select(Function(A) A.Tipo).FirstOrDefault()
-                Tipo_Conta = Classe_Administradora_Cartoes.Tipos_Cartao.Where(Function(T) Classe_Financeiro_Contas_Filtros_v2.Codigo(T) = Tipo).DefaultIfEmpty(Tipo_Conta).First()
+                If Not _Tipo_Conta_Tela.HasValue Then _Tipo_Conta_Tela = Tipo_Conta
+                Tipo_Conta = Classe_Administradora_Cartoes.Tipos_Cartao.Where(Function(T) Classe_Financeiro_Contas_Filtros_v2.Codigo(T) = Tipo).DefaultIfEmpty(_Tipo_Conta_Tela.Value).First()
             End If
         End Using
     End Sub
