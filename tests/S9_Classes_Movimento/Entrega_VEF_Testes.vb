@@ -80,4 +80,22 @@ Public Class Entrega_VEF_Testes
         Assert.Equal(45D, Estoque())
     End Sub
 
+    ''' <summary>
+    ''' Stock 6 and a future-delivery sale of P1 5 with 2 delivered: the inventory report counts 4, as the item header does,
+    ''' and the sale, raised to 7, has 6 for it (the 4 and its own 2 delivered), not 9.
+    ''' </summary>
+    <Fact>
+    Public Sub Entrega_Parcial_Conta_No_Inventario_E_Na_Falta_De_Estoque_So_O_Entregue()
+        Dim Movimentos As New List(Of Movimento) From {New Movimento With {.Ordem = 1, .Entrada_Saida = "E"}, New Movimento With {.Ordem = 2, .Entrada_Saida = "S"}}
+        Dim Venda As New Movimento_Item_Saida With {.Quantidade = 5D}
+        Venda.Linha_Banco_Dados.Ordem_Movimento = 2 : Venda.Linha_Banco_Dados.Ordem_Prod_Serv = 1 : Venda.Linha_Banco_Dados.Codigo = "P1"
+        Venda.Linha_Banco_Dados.Estoque_Efetivado = 2D
+        Dim Itens = {New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 1, .Quantidade = 6D, .Estoque_Efetivado = 6D}, Venda.Linha_Banco_Dados}
+
+        Dim Estoque = Classe_Inventario_Relatorio.Saldos(Itens.AsQueryable(), Movimentos.AsQueryable(), 0, Nothing, False)(1)
+        Assert.Equal(4D, Estoque)
+        Venda.Quantidade = 7D
+        Assert.Contains("há 6 e foram lançados 7", Classe_Movimento_Item.Mensagem_Sem_Estoque({Venda}, Function(Produto) Estoque))
+    End Sub
+
 End Class

@@ -70,7 +70,7 @@ Public Class Movimento_Saida_Testes
                        Dim Novo As New Movimento_Item_Saida With {.Quantidade = Qtde}
                        Novo.Linha_Banco_Dados.Ordem_Prod_Serv = Ordem
                        Novo.Linha_Banco_Dados.Codigo = "P" & Ordem
-                       Novo.Linha_Banco_Dados.Estoque_Efetivado = If(Efetivado, 1D, 0D)
+                       Novo.Linha_Banco_Dados.Estoque_Efetivado = If(Efetivado, Qtde, 0D)
                        Return CType(Novo, Movimento_Item)
                    End Function
         Dim Estoque = Function(Ordem As Integer) 4D

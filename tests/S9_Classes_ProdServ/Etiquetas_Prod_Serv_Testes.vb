@@ -28,13 +28,13 @@ Public Class Etiquetas_Prod_Serv_Testes
             New Movimento With {.Ordem = 3, .Ordem_Filial = 2, .Entrada_Saida = "E", .Data = #2026-03-10#},
             New Movimento With {.Ordem = 4, .Ordem_Filial = 1, .Entrada_Saida = "E", .Data = #2026-03-20 15:00:00#}}
         Dim Itens As New List(Of View_Movimento_Prod_Serv) From {
-            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 7, .Ordem_Cor = 1, .Quantidade = 10, .Estoque_Efetivado = 1},
-            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 7, .Ordem_Cor = 2, .Quantidade = 2, .Estoque_Efetivado = 1},
-            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 2, .Ordem_Prod_Serv = 7, .Ordem_Cor = 1, .Quantidade = 4, .Estoque_Efetivado = 1},
-            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 2, .Ordem_Prod_Serv = 7, .Ordem_Cor = 2, .Quantidade = 2, .Estoque_Efetivado = 1},
-            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 3, .Ordem_Prod_Serv = 7, .Ordem_Cor = 1, .Quantidade = 9, .Estoque_Efetivado = 1},
-            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 4, .Ordem_Prod_Serv = 7, .Ordem_Cor = 1, .Quantidade = 3, .Estoque_Efetivado = 1},
-            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 4, .Ordem_Prod_Serv = 8, .Quantidade = 5, .Estoque_Efetivado = 1}}
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 7, .Ordem_Cor = 1, .Quantidade = 10, .Estoque_Efetivado = 10},
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 7, .Ordem_Cor = 2, .Quantidade = 2, .Estoque_Efetivado = 2},
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 2, .Ordem_Prod_Serv = 7, .Ordem_Cor = 1, .Quantidade = 4, .Estoque_Efetivado = 4},
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 2, .Ordem_Prod_Serv = 7, .Ordem_Cor = 2, .Quantidade = 2, .Estoque_Efetivado = 2},
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 3, .Ordem_Prod_Serv = 7, .Ordem_Cor = 1, .Quantidade = 9, .Estoque_Efetivado = 9},
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 4, .Ordem_Prod_Serv = 7, .Ordem_Cor = 1, .Quantidade = 3, .Estoque_Efetivado = 3},
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 4, .Ordem_Prod_Serv = 8, .Quantidade = 5, .Estoque_Efetivado = 5}}
         Dim Produtos = New List(Of Prod_Serv) From {New Prod_Serv With {.Ordem = 7, .Codigo = "A7", .Nome = "Camisa"}}.AsQueryable()
 
         Dim Estoque = Classe_Etiquetas_Prod_Serv.Etiquetas_Do_Estoque(Produtos, Itens.AsQueryable(), Movimentos.AsQueryable(), 1, Nothing, Nothing)

@@ -23,12 +23,12 @@ Public Class Estoque_Vendas_Grade_Relatorio_Testes
             New Movimento With {.Ordem = 3, .Ordem_Filial = 1, .Entrada_Saida = "S", .Data = #3/10/2026#},
             New Movimento With {.Ordem = 4, .Ordem_Filial = 2, .Entrada_Saida = "E", .Data = #3/1/2026#}}
         Dim Itens As New List(Of View_Movimento_Prod_Serv) From {
-            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 9, .Ordem_Cor = 1, .Ordem_Tamanho = 1, .Quantidade = 10, .Estoque_Efetivado = 1},
-            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 9, .Ordem_Cor = 1, .Ordem_Tamanho = 2, .Quantidade = 5, .Estoque_Efetivado = 1},
-            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 9, .Ordem_Cor = 2, .Ordem_Tamanho = 1, .Quantidade = 8, .Estoque_Efetivado = 1},
-            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 2, .Ordem_Prod_Serv = 9, .Ordem_Cor = 1, .Ordem_Tamanho = 2, .Quantidade = 2, .Estoque_Efetivado = 1},
-            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 3, .Ordem_Prod_Serv = 9, .Ordem_Cor = 1, .Ordem_Tamanho = 1, .Quantidade = 3, .Estoque_Efetivado = 1},
-            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 4, .Ordem_Prod_Serv = 9, .Ordem_Cor = 1, .Ordem_Tamanho = 1, .Quantidade = 50, .Estoque_Efetivado = 1}}
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 9, .Ordem_Cor = 1, .Ordem_Tamanho = 1, .Quantidade = 10, .Estoque_Efetivado = 10},
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 9, .Ordem_Cor = 1, .Ordem_Tamanho = 2, .Quantidade = 5, .Estoque_Efetivado = 5},
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 9, .Ordem_Cor = 2, .Ordem_Tamanho = 1, .Quantidade = 8, .Estoque_Efetivado = 8},
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 2, .Ordem_Prod_Serv = 9, .Ordem_Cor = 1, .Ordem_Tamanho = 2, .Quantidade = 2, .Estoque_Efetivado = 2},
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 3, .Ordem_Prod_Serv = 9, .Ordem_Cor = 1, .Ordem_Tamanho = 1, .Quantidade = 3, .Estoque_Efetivado = 3},
+            New View_Movimento_Prod_Serv With {.Ordem_Movimento = 4, .Ordem_Prod_Serv = 9, .Ordem_Cor = 1, .Ordem_Tamanho = 1, .Quantidade = 50, .Estoque_Efetivado = 50}}
         Dim Grades As New List(Of Prod_Serv_Grade) From {
             New Prod_Serv_Grade With {.Ordem_Prod_Serv = 9, .Ordem_Cor = 1, .Ordem_Tamanho = 1},
             New Prod_Serv_Grade With {.Ordem_Prod_Serv = 9, .Ordem_Cor = 1, .Ordem_Tamanho = 2},

@@ -10,10 +10,10 @@ Public Class Inventario_Relatorio_Testes
         New Movimento With {.Ordem = 3, .Ordem_Filial = 1, .Entrada_Saida = "S", .Data = #4/5/2026#},
         New Movimento With {.Ordem = 4, .Ordem_Filial = 2, .Entrada_Saida = "E", .Data = #3/1/2026#}}
     Private ReadOnly Itens As New List(Of View_Movimento_Prod_Serv) From {
-        New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 9, .Quantidade = 10, .Estoque_Efetivado = 1},
-        New View_Movimento_Prod_Serv With {.Ordem_Movimento = 2, .Ordem_Prod_Serv = 9, .Quantidade = 3, .Estoque_Efetivado = 1},
-        New View_Movimento_Prod_Serv With {.Ordem_Movimento = 3, .Ordem_Prod_Serv = 9, .Quantidade = 4, .Estoque_Efetivado = 1},
-        New View_Movimento_Prod_Serv With {.Ordem_Movimento = 4, .Ordem_Prod_Serv = 9, .Quantidade = 50, .Estoque_Efetivado = 1}}
+        New View_Movimento_Prod_Serv With {.Ordem_Movimento = 1, .Ordem_Prod_Serv = 9, .Quantidade = 10, .Estoque_Efetivado = 10},
+        New View_Movimento_Prod_Serv With {.Ordem_Movimento = 2, .Ordem_Prod_Serv = 9, .Quantidade = 3, .Estoque_Efetivado = 3},
+        New View_Movimento_Prod_Serv With {.Ordem_Movimento = 3, .Ordem_Prod_Serv = 9, .Quantidade = 4, .Estoque_Efetivado = 4},
+        New View_Movimento_Prod_Serv With {.Ordem_Movimento = 4, .Ordem_Prod_Serv = 9, .Quantidade = 50, .Estoque_Efetivado = 50}}
 
     <Fact>
     Public Sub Estoque_Na_Data_Retroativa_Valorizado_Pelo_Custo_Medio()

@@ -234,7 +234,7 @@ Public Class Classe_Etiquetas_Prod_Serv
                            (Not Periodo OrElse (M.Entrada_Saida = Entrada AndAlso (Not Data_Inicial.HasValue OrElse M.Data >= Data_Inicial) AndAlso
                                                 (Not Depois_Fim.HasValue OrElse M.Data < Depois_Fim)))
                      Group By P.Ordem, P.Codigo, P.Nome, I.Ordem_Cor, I.Ordem_Tamanho
-                     Into Quantidade = Sum(If(M.Entrada_Saida = Entrada, I.Quantidade, -I.Quantidade))
+                     Into Quantidade = Sum(If(M.Entrada_Saida = Entrada, I.Estoque_Efetivado, -I.Estoque_Efetivado))
                      Where Quantidade > 0
                      Order By Nome
         Return Saldos.ToList().Select(Function(S) New Etiquetas_Pendentes With {.Ordem_Prod_Serv = S.Ordem, .Prod_Serv_Codigo = S.Codigo, .Prod_Serv_Nome = S.Nome,

@@ -56,7 +56,7 @@ Public Class Classe_ProdServ_Detalhe_Estoque
         Dim Itens = Itens_Do_Produto(Contexto, Ordem_Prod_Serv, Ordem_Filial).Where(Function(I) I.Item.Estoque_Efetivado <> 0).ToList()
         Return Itens.Select(Function(I) New Movimentacao With {.Ordem_Filial = I.Movimento.Ordem_Filial, .Entrada_Saida = I.Movimento.Entrada_Saida,
                                                                .Ordem_Cor = I.Item.Ordem_Cor, .Ordem_Tamanho = I.Item.Ordem_Tamanho, .Ordem_Edicao = I.Item.Ordem_Edicao,
-                                                               .Quantidade = I.Item.Quantidade}).ToList()
+                                                               .Quantidade = I.Item.Estoque_Efetivado}).ToList()
     End Function
 
     ''' <summary>

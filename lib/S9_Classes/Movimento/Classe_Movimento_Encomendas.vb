@@ -422,7 +422,7 @@ Public Class Classe_Movimento_Encomendas
                            Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
                            Where I.Ordem_Prod_Serv = Produto AndAlso I.Ordem_Cor = Cor AndAlso I.Ordem_Tamanho = Tamanho AndAlso Not I.Linha_Excluida AndAlso
                                  I.Estoque_Efetivado <> 0 AndAlso M.Ordem_Filial = Filial
-                           Select If(M.Entrada_Saida = Entrada, I.Quantidade, -I.Quantidade)).ToList().Sum()
+                           Select If(M.Entrada_Saida = Entrada, I.Estoque_Efetivado, -I.Estoque_Efetivado)).ToList().Sum()
             Dim Reservado = Contexto.Set(Of Encomendas)().Where(Function(E) E.Ordem <> Ordem AndAlso E.Reservado AndAlso E.Situacao = Pendente AndAlso E.Ordem_Filial = Filial AndAlso
                                                                    E.Ordem_Prod_Serv = Produto AndAlso E.Ordem_Cor = Cor AndAlso E.Ordem_Tamanho = Tamanho).
                                                              Select(Function(E) E.Quantidade_Disponivel).ToList().Sum()

@@ -515,7 +515,7 @@ Public MustInherit Class Classe_Movimento_Item
     Public Shared Function Mensagem_Sem_Estoque(Itens As IEnumerable(Of Movimento_Item), Estoque As Func(Of Integer, Decimal)) As String
         For Each Produto In Itens.Where(Function(I) I.Linha_Banco_Dados.Ordem_Prod_Serv.HasValue).GroupBy(Function(I) I.Linha_Banco_Dados.Ordem_Prod_Serv.Value)
             Dim Pedido = Produto.Sum(Function(I) I.Quantidade)
-            Dim Ja_Efetivado = Produto.Where(Function(I) I.Linha_Banco_Dados.Estoque_Efetivado <> 0).Sum(Function(I) I.Quantidade)
+            Dim Ja_Efetivado = Produto.Sum(Function(I) I.Linha_Banco_Dados.Estoque_Efetivado)
             Dim Disponivel = Estoque(Produto.Key) + Ja_Efetivado
             If Pedido > Disponivel Then
                 Dim Item = Produto.First().Linha_Banco_Dados

@@ -52,7 +52,7 @@ Public Class Classe_Distribuicao_Sub_Relatorio
                 Dim Estoques = (From I In Contexto.Set(Of View_Movimento_Prod_Serv)().AsNoTracking()
                                 Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
                                 Where Not I.Linha_Excluida AndAlso I.Estoque_Efetivado <> 0 AndAlso (Ordem_Fornecedor = 0 OrElse Ordens.Contains(I.Ordem_Prod_Serv))
-                                Group By I.Ordem_Prod_Serv, M.Ordem_Filial Into Estoque = Sum(If(M.Entrada_Saida = Entrada, I.Quantidade, -I.Quantidade))
+                                Group By I.Ordem_Prod_Serv, M.Ordem_Filial Into Estoque = Sum(If(M.Entrada_Saida = Entrada, I.Estoque_Efetivado, -I.Estoque_Efetivado))
                                 Select Ordem_Prod_Serv, Ordem_Filial, Estoque).ToList()
                 Dim Nome_Filial = If(Filiais.ContainsKey(Filial), Filiais(Filial), "")
                 Lista = Distribuir(Produtos.Select(Function(P) Nomes(P.Ordem)),

@@ -93,7 +93,7 @@ Public Class Classe_Estoque_Analitico_Relatorio
                          Where I.Estoque_Efetivado <> 0 AndAlso Not I.Linha_Excluida AndAlso Not M.Apagado AndAlso
                                M.Ordem_Filial = Filial AndAlso M.Data < Fim AndAlso (Produto = 0 OrElse I.Ordem_Prod_Serv = Produto)
                          Group By Ordem_Prod_Serv = I.Ordem_Prod_Serv, Mes = If(M.Data < Inicio, 0, M.Data.Value.Month), E_Entrada = (M.Entrada_Saida = Entrada)
-                         Into Quantidade = Sum(I.Quantidade)).ToList()
+                         Into Quantidade = Sum(I.Estoque_Efetivado)).ToList()
             Dim Ordens = Somas.Select(Function(S) S.Ordem_Prod_Serv).Distinct().ToList()
             Dim Produtos = Contexto.Set(Of Prod_Serv)().AsNoTracking().Where(Function(P) Ordens.Contains(P.Ordem)).ToList()
             Dim Trocar = Utilizar_Outro_Tipo_Codigo_Produto, Por_Codigo = Ordem = "Código"

@@ -121,7 +121,7 @@ Public Class Classe_Estoque_Relatorio
                 Dim Saldos = (From I In Contexto.Set(Of View_Movimento_Prod_Serv)()
                               Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
                               Where I.Estoque_Efetivado <> 0 AndAlso Not I.Linha_Excluida AndAlso M.Ordem_Filial = Filial AndAlso I.Ordem_Prod_Serv.HasValue
-                              Group If(M.Entrada_Saida = Entrada, I.Quantidade, -I.Quantidade) By Produto = I.Ordem_Prod_Serv.Value Into Saldo = Sum()).
+                              Group If(M.Entrada_Saida = Entrada, I.Estoque_Efetivado, -I.Estoque_Efetivado) By Produto = I.Ordem_Prod_Serv.Value Into Saldo = Sum()).
                               ToDictionary(Function(S) S.Produto, Function(S) S.Saldo)
                 Dim Classes = Contexto.Set(Of Classes)().AsNoTracking().ToDictionary(Function(C) C.Ordem, Function(C) C.Nome)
                 Dim Lidos = Produtos.Select(Function(P) New With {P.Ordem, P.Codigo, P.Nome, P.Ordem_Classe}).ToList()

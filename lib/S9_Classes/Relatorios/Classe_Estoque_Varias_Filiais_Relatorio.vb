@@ -119,7 +119,7 @@ Public Class Classe_Estoque_Varias_Filiais_Relatorio
                 Dim Efetivados = (From I In Contexto.Set(Of View_Movimento_Prod_Serv)()
                                   Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
                                   Where I.Estoque_Efetivado <> 0 AndAlso Not I.Linha_Excluida AndAlso I.Ordem_Prod_Serv.HasValue AndAlso Ordens.Contains(M.Ordem_Filial)
-                                  Group I.Quantidade By Produto = I.Ordem_Prod_Serv.Value, M.Ordem_Filial, Entra = (M.Entrada_Saida = Entrada) Into Quantidade = Sum()).ToList()
+                                  Group I.Estoque_Efetivado By Produto = I.Ordem_Prod_Serv.Value, M.Ordem_Filial, Entra = (M.Entrada_Saida = Entrada) Into Quantidade = Sum()).ToList()
                 Dim Estoque = Saldos(Efetivados.Select(Function(E) Tuple.Create(E.Produto, E.Ordem_Filial, E.Entra, E.Quantidade)))
                 If Mostrar_Estoque_Disponivel Then
                     For Each Filial In Ordens

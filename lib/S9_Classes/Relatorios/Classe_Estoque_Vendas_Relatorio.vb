@@ -126,7 +126,7 @@ Public Class Classe_Estoque_Vendas_Relatorio
                           Select Produto = I.Ordem_Prod_Serv.Value, I.Ordem_Cor, I.Ordem_Tamanho, I.Quantidade, I.Estoque_Efetivado,
                                  M.Entrada_Saida, M.Apagado, M.Data).ToList()
         Dim Estoque = Do_Periodo.Where(Function(X) X.Estoque_Efetivado <> 0).
-            ToLookup(Function(X) Tuple.Create(X.Produto, X.Ordem_Cor, X.Ordem_Tamanho), Function(X) If(X.Entrada_Saida = Entrada, X.Quantidade, -X.Quantidade))
+            ToLookup(Function(X) Tuple.Create(X.Produto, X.Ordem_Cor, X.Ordem_Tamanho), Function(X) If(X.Entrada_Saida = Entrada, X.Estoque_Efetivado, -X.Estoque_Efetivado))
         Dim Vendas = Do_Periodo.Where(Function(X) X.Entrada_Saida = Saida AndAlso Not X.Apagado AndAlso X.Data >= Inicio AndAlso X.Data < Fim).
             ToLookup(Function(X) Tuple.Create(X.Produto, X.Ordem_Cor, X.Ordem_Tamanho), Function(X) X.Quantidade)
 

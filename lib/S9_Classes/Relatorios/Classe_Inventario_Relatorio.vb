@@ -144,7 +144,7 @@ Public Class Classe_Inventario_Relatorio
                 Join M In Movimentos On I.Ordem_Movimento Equals M.Ordem
                 Where I.Estoque_Efetivado <> 0 AndAlso Not I.Linha_Excluida AndAlso M.Ordem_Filial = Filial AndAlso I.Ordem_Prod_Serv.HasValue AndAlso
                       (Not Retroativo OrElse If(Pela_Efetivacao AndAlso M.Data_Passou_Efetivacao_Estoque.HasValue, M.Data_Passou_Efetivacao_Estoque, M.Data) < Limite)
-                Group If(M.Entrada_Saida = Entrada, I.Quantidade, -I.Quantidade) By Produto = I.Ordem_Prod_Serv.Value Into Saldo = Sum()).
+                Group If(M.Entrada_Saida = Entrada, I.Estoque_Efetivado, -I.Estoque_Efetivado) By Produto = I.Ordem_Prod_Serv.Value Into Saldo = Sum()).
                 ToDictionary(Function(S) S.Produto, Function(S) S.Saldo)
     End Function
 

@@ -113,7 +113,7 @@ Public Class Classe_Produtos_Comprar_Demanda_Relatorio
                                       Ordens.Contains(I.Ordem_Prod_Serv)
                                 Select I, M
                     Dim Estoques = (From X In Itens Where X.I.Estoque_Efetivado <> 0
-                                    Group By X.I.Ordem_Prod_Serv Into Estoque = Sum(If(X.M.Entrada_Saida = Entrada, X.I.Quantidade, -X.I.Quantidade))).
+                                    Group By X.I.Ordem_Prod_Serv Into Estoque = Sum(If(X.M.Entrada_Saida = Entrada, X.I.Estoque_Efetivado, -X.I.Estoque_Efetivado))).
                                    ToDictionary(Function(E) E.Ordem_Prod_Serv.Value, Function(E) E.Estoque)
                     Dim Com_Operacao = From X In Itens
                                        Join V In Contexto.Set(Of View_Movimento_Pesquisa)() On V.Ordem_Movimento Equals X.M.Ordem

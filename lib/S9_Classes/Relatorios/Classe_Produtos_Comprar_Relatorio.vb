@@ -186,7 +186,7 @@ Public Class Classe_Produtos_Comprar_Relatorio
                                 Where Not I.Linha_Excluida AndAlso M.Ordem_Filial = Filial AndAlso Not M.Apagado AndAlso Ordens.Contains(I.Ordem_Prod_Serv)
                                 Select I, M
                     Dim Estoques = (From X In Itens Where X.I.Estoque_Efetivado <> 0
-                                    Group By X.I.Ordem_Prod_Serv Into Estoque = Sum(If(X.M.Entrada_Saida = Entrada, X.I.Quantidade, -X.I.Quantidade))).
+                                    Group By X.I.Ordem_Prod_Serv Into Estoque = Sum(If(X.M.Entrada_Saida = Entrada, X.I.Estoque_Efetivado, -X.I.Estoque_Efetivado))).
                                    ToDictionary(Function(E) E.Ordem_Prod_Serv.Value, Function(E) E.Estoque)
                     Dim Pedidos As New Dictionary(Of Integer, Decimal)
                     If Com_Pedidos Then

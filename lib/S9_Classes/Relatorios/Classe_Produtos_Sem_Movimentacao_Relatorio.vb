@@ -459,7 +459,7 @@ Public Class Classe_Produtos_Sem_Movimentacao_Relatorio
                                 (X.Entrada_Saida = Entrada AndAlso (Entradas.Contains(X.Tipo) OrElse (Outros_Entrada AndAlso Not Listados_Entrada.Contains(X.Tipo)))))
                          Select X.Ordem_Prod_Serv.Value).Distinct().ToList())
                     Dim Estoques = (From X In Itens Where X.Estoque_Efetivado <> 0
-                                    Group By X.Ordem_Prod_Serv Into Estoque = Sum(If(X.Entrada_Saida = Entrada, X.Quantidade, -X.Quantidade))).
+                                    Group By X.Ordem_Prod_Serv Into Estoque = Sum(If(X.Entrada_Saida = Entrada, X.Estoque_Efetivado, -X.Estoque_Efetivado))).
                                    ToDictionary(Function(E) E.Ordem_Prod_Serv.Value, Function(E) E.Estoque)
                     Dim Ultimas_Vendas = (From X In Itens Where X.Entrada_Saida = Saida AndAlso Vendas.Contains(X.Tipo)
                                           Group By X.Ordem_Prod_Serv Into Data = Max(X.Data)).ToDictionary(Function(U) U.Ordem_Prod_Serv.Value, Function(U) U.Data)
