@@ -275,7 +275,7 @@ Public Class FreteEntradaControl
                                                    ' selected carrier's Ordem becomes the saved key,
                                                    ' which the Busca_Transportadora box shows through
                                                    ' its Valor_Salvar binding.
-                                                   Dim Detalhe_Transportadora = CType(_Controlador_Movimento, Classe_Movimento_Entrada_Tela_Entrada).Controlador_Movimento_Entrega.Detalhe_Transportadora
+                                                   Dim Detalhe_Transportadora As Detalhes_Sub_Tabela(Of View_Frete_Transporte_Transportadora) = CType(_Controlador_Movimento, Classe_Movimento_Entrada_Tela_Entrada).Controlador_Movimento_Entrega.Detalhe_Transportadora
 
                                                    Detalhe_Transportadora.Valor_Salvar = Entidade_Selecionada.Ordem
 

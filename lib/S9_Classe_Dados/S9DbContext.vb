@@ -131,6 +131,8 @@ Partial Public Class S9DbContext
             "M.Data, M.Sequencia AS Sequencia_Entrega, I.Quantidade " &
             "FROM View_Movimento_Prod_Serv I JOIN Movimento M ON M.Ordem = I.Ordem_Movimento JOIN Movimento V ON V.Ordem = M.Ordem_Movimento_Referenciado " &
             "WHERE M.Tipo_Operacao IN ('EVF', 'CVE') AND M.Apagado = 0 AND I.Linha_Excluida = 0",
+        "CREATE VIEW View_Frete_Transporte_Transportadora AS SELECT F.Ordem, F.Codigo, F.Nome, ISNULL(T.Ordem_Cli_For, 0) AS Ordem_Cli_For " &
+            "FROM Frete F LEFT JOIN Frete_Transportadora T ON T.Ordem_Frete = F.Ordem WHERE F.Tipo_Transporte = 'T'",
         "CREATE VIEW View_Plano_Contas2 AS SELECT P.Ordem, P.Codigo, P.Nome, U.Nome AS Nome_Plano_Contas1 FROM Plano_Contas2 P LEFT JOIN Plano_Contas1 U ON U.Ordem = P.Ordem_Plano_Contas1",
         "CREATE VIEW View_Plano_Contas3 AS SELECT P.Ordem, P.Codigo, P.Rec_Desp, P.Nome FROM Plano_Contas3 P",
         "CREATE VIEW View_Prod_Serv_Fracionamento AS SELECT F.Ordem, P.Codigo AS Codigo_Prod_Serv_Fracionado, F.Ordem_Prod_Serv_Fracionado, F.Ordem_Prod_Serv, " &

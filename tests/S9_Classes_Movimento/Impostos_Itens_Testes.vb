@@ -36,9 +36,9 @@ Public Class Impostos_Itens_Testes
     End Sub
 
     ''' <summary>
-    ''' A purchase of P1 10 x 8,50 and P2 4 x 12,25 with 20,00 of freight typed as paid apart (Com_CIF, the box's value):
-    ''' the products share it, the purchase's total stays 134,00, and once its finance is effected the freight's payment
-    ''' is its own payable to the carrier, of the freight's description, related to the purchase's accounts.
+    ''' A purchase of P1 10 x 8,50 and P2 4 x 12,25 with 20,00 of freight typed as paid apart (Com_CIF) to carrier T1 typed by
+    ''' its code: the products share it, the purchase's total stays 134,00, and once its finance is effected the freight's
+    ''' payment is its own payable to the carrier's customer, of the freight's description, related to the purchase's accounts.
     ''' </summary>
     <Fact>
     Public Sub Frete_Pago_Separado_Rateado_Nos_Itens_E_Conta_Propria_Da_Transportadora()
@@ -56,7 +56,8 @@ Public Class Impostos_Itens_Testes
                 Next
                 Compra.Linha.Frete_Valor_Separado_Somado = 20D
                 Compra.Linha.Frete_Descricao_Conta = "Frete NF 401"
-                Compra.Controlador_Movimento_Entrega.Linha.Ordem_Transportadora = 7
+                Compra.Linha.Tipo_Recebimento_Frete_Enum = CStr(S9_Ambiente.Enumerador.Tipo_Recebimento_Frete.Com_CIF)
+                Compra.Controlador_Movimento_Entrega.Detalhe_Transportadora.Valor_Chave = "401"
                 Compra.Controlador_Formas_Recebimento_Pagamento_Frete.Controlador_Parcelamento.Lista_Formas_Contas.Add(
                     New Financeiro_Formas_Recebimento_Pagamento_Contas_v2 With {.Tipo = "1", .Valor = 20D, .Numero_Parcela = 1, .Quantidade_Parcelas = 1, .Data_Vencimento = #7/10/2026#})
                 Compra.Gravar()
@@ -64,11 +65,54 @@ Public Class Impostos_Itens_Testes
                 Compra.Efetiva_GravaAsync().Wait()
                 Fretes.AddRange(Compra.Controlador_Itens.Lista_Produtos_Sem_Excluidos.Select(Function(I) I.Linha_Banco_Dados.Frete_Valor))
                 Total = Compra.Linha.Preco_Final_Somado
-            End Sub)
+            End Sub, Transportadora_T1)
         Assert.Equal({12.69D, 7.31D}, Fretes)
         Assert.Equal(134D, Total)
         Dim Conta = Servidor.Inserida("Financeiro_Contas")
         Assert.Equal({"20", "7", "Frete NF 401"}, {Conta("Valor_Total"), Conta("Ordem_Cli_For"), Conta("Descricao")}.Select(Function(V) CStr(V)))
+    End Sub
+
+    ''' <summary>Carrier T1 (code 401), whose register's customer is 7.</summary>
+    Private Shared ReadOnly Property Transportadora_T1 As New Dictionary(Of String, IEnumerable) From {
+        {"View_Frete_Transporte_Transportadora", {New View_Frete_Transporte_Transportadora With {.Ordem = 4, .Codigo = "401", .Nome = "T1", .Ordem_Cli_For = 7}}}}
+
+    ''' <summary>
+    ''' Two new purchases on one entry screen, each of P1 10 x 8,50 with 20,00 of freight and carrier T1 typed by its code in the
+    ''' freight panel's box: the carrier shows its name and gives its customer, which "Informar Pagamento" asks with Pago_Junto;
+    ''' each purchase's delivery is written with the carrier; the freight paid with the receipt is a payable to the customer,
+    ''' and with "who pays" left as it comes none is written.
+    ''' </summary>
+    <Fact>
+    Public Sub Transportadora_Digitada_Vai_Com_A_Entrada_E_O_Frete_Ao_Seu_Cliente()
+        Dim Detalhes As New List(Of Object)
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Compra As New Classe_Movimento_Entrada_Tela_Entrada
+                For Each Quem_Paga In {CStr(S9_Ambiente.Enumerador.Tipo_Recebimento_Frete.Pago_Junto), Nothing}
+                    Compra.Nova_Linha()
+                    Dim Item = Compra.Controlador_Itens.Instanciar_Linha()
+                    Item.Linha_Banco_Dados.Tipo = "P"
+                    Item.Quantidade = 10D
+                    Item.Preco_Unitario = 8.5D
+                    Compra.Controlador_Itens.Lista_Adiciona_Linha(Item)
+                    Compra.Linha.Tipo_Recebimento_Frete_Enum = Quem_Paga
+                    Compra.Linha.Frete_Valor_Separado_Somado = 20D
+                    Compra.Linha.Frete_Descricao_Conta = "Frete " & If(Quem_Paga, "sem quem paga")
+                    Campos_Ligados_Testes.Escrever(Compra, Campos_Ligados_Testes.Caminho("UC_Frete_Entrada", "Busca_Transportadora", "Text"), "401")
+                    Dim Transportadora = Compra.Controlador_Movimento_Entrega.Detalhe_Transportadora
+                    Detalhes.AddRange({Transportadora.Detalhe, Transportadora.Valor_Adicional})
+                    Compra.Controlador_Formas_Recebimento_Pagamento_Frete.Controlador_Parcelamento.Lista_Formas_Contas.Add(
+                        New Financeiro_Formas_Recebimento_Pagamento_Contas_v2 With {.Tipo = "1", .Valor = 20D, .Numero_Parcela = 1, .Quantidade_Parcelas = 1, .Data_Vencimento = #7/10/2026#})
+                    Compra.Gravar()
+                    Compra.Linha.Efetivando_Financeiro = True
+                    Compra.Efetiva_GravaAsync().Wait()
+                Next
+            End Sub, Transportadora_T1)
+        Dim Inseridas = Function(Tabela As String, Coluna As String) Servidor.Comandos.Select(Function(C, I) If(C.StartsWith("INSERT [dbo].[" & Tabela & "]("), CStr(Servidor.Valores(I)(Coluna)), Nothing)).Where(Function(V) V IsNot Nothing)
+        Assert.Equal({"401 - T1", 7, "401 - T1", 7}, Detalhes)
+        Assert.Equal({"4", "4"}, Inseridas("Movimento_Entrega", "Ordem_Transportadora"))
+        Assert.Equal({"Frete 2"}, Inseridas("Financeiro_Contas", "Descricao"))
+        Assert.Equal({"7"}, Inseridas("Financeiro_Contas", "Ordem_Cli_For"))
     End Sub
 
 End Class

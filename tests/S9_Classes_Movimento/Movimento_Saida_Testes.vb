@@ -623,7 +623,7 @@ Public Class Movimento_Saida_Testes
     ''' <summary>
     ''' The delivery panel of a sale of P1 2 × 10,00 and P2 1 × 25,00 (a service beside them counts no unit) with 12 kg typed: the
     ''' weight is the sale's Peso_Final, and the freights with prices for SP are listed with their values for it, in São Paulo (the
-    ''' capital) the own fleet per item 14,00, the carrier per parcel 12,00 with its customer/supplier register, the per-weight one
+    ''' capital) the own fleet per item 14,00, the carrier per parcel 12,00 with its carrier's key, the per-weight one
     ''' 28,00 (10–50 kg); in Campinas 21,00, 18,00, 28,00; one with prices for RJ only is not listed, nor the carrier in MG, whose
     ''' row the carrier register wrote with no prices. The state typed in the panel's UF box announces the list again.
     ''' </summary>
@@ -666,7 +666,7 @@ Public Class Movimento_Saida_Testes
                                                                      Entrega.Quantidade_Itens, Entrega.Peso)
             Assert.Equal({"FW", "FP", "FT"}, Linhas.Select(Function(L) L.Codigo_Frete))
             Assert.Equal(If(Cidade = "Campinas", {28D, 21D, 18D}, {28D, 14D, 12D}), Linhas.Select(Function(L) L.Valor_Frete))
-            Assert.Equal({0, 0, 40}, Linhas.Select(Function(L) L.Ordem_Frete))
+            Assert.Equal({0, 0, 2}, Linhas.Select(Function(L) L.Ordem_Frete))
         Next
         Assert.Empty(Classe_Movimento_Entrega.Montar_Linhas_Frete(Fretes, {}, "MG", "Belo Horizonte", Entrega.Quantidade_Itens, Entrega.Peso))
     End Sub

@@ -87,10 +87,13 @@ Public Class Transferencia_Testes
             End Sub, New Dictionary(Of String, IEnumerable) From {{"Filiais", {New S9_Classe_Dados.Filiais With {.Ordem = 2, .Codigo = "002", .Nome = "Filial Dois"}}}})
     End Sub
 
-    ''' <summary>A new transfer to branch 2, started (Iniciar writes it), takes its first product as the item header adds it.</summary>
+    ''' <summary>
+    ''' A new transfer to branch 2, started (Iniciar writes it under the number its movement's sequence gives, which the
+    ''' receiving's box looks up), takes its first product as the item header adds it.
+    ''' </summary>
     <Fact>
     Public Sub Transferencia_Iniciada_Recebe_O_Primeiro_Produto()
-        Consultas_Traduzidas_Testes.Servidor(
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
             Sub()
                 Dim Transferencia As New Classe_Saida_Tela_Transferencia(False)
                 Transferencia.Nova_Linha()
@@ -100,6 +103,7 @@ Public Class Transferencia_Testes
                 Transferencia.Adiciona_Prod_Serv(True)
                 Assert.Single(Transferencia.Controlador_Itens.Lista_Sem_Excluidos)
             End Sub)
+        Assert.Equal(CStr(Servidor.Inserida("Movimento")("Sequencia")), CStr(Servidor.Inserida("Movimento_Transferencias")("Numero")))
     End Sub
 
     ''' <summary>Received with supplier 77 chosen, the entry is looked up as 77's, not as the transfer movement's own customer (55).</summary>

@@ -837,8 +837,8 @@ Public MustInherit Class Classe_Movimento
             Preencher_Pesquisa()
             MyBase.Gravar_Linha()
             Gravar_Documentos_Fiscais()
-            ' A delivery the panel wrote before the movement had its key becomes the movement's.
-            If _Controlador_Movimento_Entrega IsNot Nothing AndAlso Not _Controlador_Movimento_Entrega.Linha_Nova AndAlso _Controlador_Movimento_Entrega.Linha.Ordem_Movimento = 0 Then _Controlador_Movimento_Entrega.Gravar_Linha()
+            ' A delivery the panel wrote before the movement had its key becomes the movement's; a new one with a carrier (the entry's) is written with it.
+            If _Controlador_Movimento_Entrega IsNot Nothing AndAlso If(_Controlador_Movimento_Entrega.Linha_Nova, _Controlador_Movimento_Entrega.Linha.Ordem_Transportadora <> 0, _Controlador_Movimento_Entrega.Linha.Ordem_Movimento = 0) Then _Controlador_Movimento_Entrega.Gravar_Linha()
             If _Controlador_DAV IsNot Nothing Then _Controlador_DAV.Gravar(Linha.Ordem)
             Movimento_Alterado = False
             Guardar_Linha_Original()

@@ -48,12 +48,12 @@ Public Class Classe_Movimento_Entrada_Tela_Entrada
 
     ''' <summary>
     ''' The payment of the freight paid apart from the purchase (Linha.Frete_Valor_Separado_Somado):
-    ''' a payable to the carrier of the delivery, kept apart from the purchase's own payment.
+    ''' a payable to the customer/supplier of the delivery's carrier, kept apart from the purchase's own payment.
     ''' </summary>
     Public ReadOnly Property Controlador_Formas_Recebimento_Pagamento_Frete As Classe_Formas_Recebimento_Pagamento_v2
         Get
             If _Controlador_Formas_Recebimento_Pagamento_Frete Is Nothing Then
-                Dim Transportadora = If(Controlador_Movimento_Entrega.Linha Is Nothing, 0, Controlador_Movimento_Entrega.Linha.Ordem_Transportadora)
+                Dim Transportadora = CInt(If(Controlador_Movimento_Entrega.Detalhe_Transportadora.Valor_Adicional, 0))
                 _Controlador_Formas_Recebimento_Pagamento_Frete = New Classe_Formas_Recebimento_Pagamento_v2(
                     Financeiro.Pagar_Receber.Pagar, Financeiro.Tela_De_Origem.Entradas, Transportadora,
                     If(Linha Is Nothing, 0, Linha.Ordem_Filial), If(Linha Is Nothing, 0D, Linha.Frete_Valor_Separado_Somado))
@@ -63,15 +63,15 @@ Public Class Classe_Movimento_Entrada_Tela_Entrada
     End Property
 
     ''' <summary>
-    ''' The freight paid apart (Com_CIF) with its payment informed and not yet written: its payment is written and each form
-    ''' becomes a payable to the carrier (Adicionar_Formas_Contas) of the freight's description and chart of accounts
+    ''' The freight paid apart (Com_CIF) or with the receipt (Pago_Junto) with its payment informed and not yet written (no
+    ''' "who pays" chosen: none): its payment is written and each form becomes a payable to the carrier (Adicionar_Formas_Contas) of the freight's description and chart of accounts
     ''' (PLANO_DE_CONTAS_FRETE_PADRAO), related to the entry's own accounts (Ordem_Financeiro_Relacao), as the accounts screen
     ''' finds the movement of a freight account (Localiza_Movimento_Frete).
     ''' </summary>
     Protected Overrides Sub Gravar_Pagamento_Frete()
         Dim Formas = _Controlador_Formas_Recebimento_Pagamento_Frete
         If Formas Is Nothing OrElse Formas.Linha.Ordem <> 0 OrElse Linha.Frete_Valor_Separado_Somado = 0 OrElse
-           Linha.Tipo_Recebimento_Frete_Enum <> Tipo_Recebimento_Frete.Com_CIF Then Exit Sub
+           Not {CStr(Tipo_Recebimento_Frete.Com_CIF), CStr(Tipo_Recebimento_Frete.Pago_Junto)}.Contains(Linha.Tipo_Recebimento_Frete_Enum) Then Exit Sub
         Formas.Confirmar_Recebimento(False)
         Dim Data = If(Formas.Linha.Data, Date.Today)
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID), Transacao = Contexto.Database.BeginTransaction()

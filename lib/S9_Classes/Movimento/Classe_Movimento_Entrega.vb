@@ -11,7 +11,7 @@ Public Class Classe_Movimento_Entrega
     Inherits S9Classe_Dados(Of Movimento_Entrega)
 
     Private ReadOnly _Controlador_Movimento As Classe_Movimento
-    Private _Detalhe_Transportadora As Detalhes_Sub_Tabela(Of Cli_For)
+    Private _Detalhe_Transportadora As Detalhes_Sub_Tabela(Of View_Frete_Transporte_Transportadora)
     Private _Transporte_Selecionado As Object
     Private _Controlador_Volumes As Classe_Entrega_Volumes
 
@@ -28,11 +28,14 @@ Public Class Classe_Movimento_Entrega
         End Get
     End Property
 
-    ''' <summary>The carrier of the delivery (Linha.Ordem_Transportadora).</summary>
-    Public ReadOnly Property Detalhe_Transportadora As Detalhes_Sub_Tabela(Of Cli_For)
+    ''' <summary>
+    ''' The carrier of the delivery (Linha.Ordem_Transportadora, its Frete), found by its code, with the customer/supplier of
+    ''' its register (Frete_Transportadora.Ordem_Cli_For) as the additional value.
+    ''' </summary>
+    Public ReadOnly Property Detalhe_Transportadora As Detalhes_Sub_Tabela(Of View_Frete_Transporte_Transportadora)
         Get
             If _Detalhe_Transportadora Is Nothing Then
-                _Detalhe_Transportadora = New Detalhes_Sub_Tabela(Of Cli_For)(S9DbContext.Conexao, "Codigo", "Nome", "Ordem")
+                _Detalhe_Transportadora = New Detalhes_Sub_Tabela(Of View_Frete_Transporte_Transportadora)(S9DbContext.Conexao, "Codigo", "Nome", "Ordem", Campo_Adicional:="Ordem_Cli_For")
                 AddHandler _Detalhe_Transportadora.Valor_SalvarChanged,
                     Sub() If Linha IsNot Nothing Then Linha.Ordem_Transportadora = CInt(If(_Detalhe_Transportadora.Valor_Salvar, 0))
             End If
@@ -125,7 +128,7 @@ Public Class Classe_Movimento_Entrega
     ''' else the interior's; per item ("I") the first unit and each further one, per parcel ("E") the parcel's value, per weight
     ''' ("P") the first unit and each further one of the weight's range (a weight no range holds gives no row, as does a state
     ''' whose row holds no price for its calculation: the carrier register writes a row for every state). A carrier's row
-    ''' has its customer/supplier register (Frete_Transportadora.Ordem_Cli_For) in Ordem_Frete.
+    ''' has its carrier (Frete_Transportadora.Ordem_Frete, the key of Detalhe_Transportadora) in Ordem_Frete.
     ''' </summary>
     Public Shared Function Montar_Linhas_Frete(Fretes As IEnumerable(Of Frete), Transportadoras As IEnumerable(Of Frete_Transportadora), Estado As String,
                                                Cidade As String, Unidades As Decimal, Peso As Decimal) As List(Of View_Frete_Simples)
@@ -150,7 +153,7 @@ Public Class Classe_Movimento_Entrega
             End Select
             Dim Transportadora = Transportadoras.FirstOrDefault(Function(T) T.Ordem_Frete = F.Ordem)
             Linhas.Add(New View_Frete_Simples With {.Ordem = F.Ordem, .Codigo_Frete = F.Codigo, .Nome = F.Nome, .Tipo_Transporte = F.Tipo_Transporte,
-                                                    .Ordem_Frete = If(Transportadora Is Nothing, 0, Transportadora.Ordem_Cli_For), .Valor_Frete = Valor})
+                                                    .Ordem_Frete = If(Transportadora Is Nothing, 0, Transportadora.Ordem_Frete), .Valor_Frete = Valor})
         Next
         Return Linhas
     End Function

@@ -176,11 +176,15 @@ Public Class Classe_Saida_Tela_Transferencia
         Return Task.FromResult(True)
     End Function
 
-    ''' <summary>Writes the movement and its pending transfer, and starts its first item, so that items can be entered.</summary>
+    ''' <summary>
+    ''' Writes the movement and its pending transfer, numbered by the movement's sequence (as its screen and searches show it),
+    ''' and starts its first item, so that items can be entered.
+    ''' </summary>
     Public Sub Iniciar_Transferencia()
         Validar_Destino(Linha.Ordem_Filial, _Controlador_Saida_Transferencia.Linha.Ordem_Filial_Para)
         Gravar()
         _Controlador_Saida_Transferencia.Linha.Ordem_Movimento = CInt(Linha.Ordem)
+        _Controlador_Saida_Transferencia.Linha.Numero = CStr(Linha.Sequencia)
         _Controlador_Saida_Transferencia.Gravar_Linha()
         Iniciar_Proximo_Item()
     End Sub

@@ -11,7 +11,7 @@ Imports S9_Utilitarios_Dados
 Public Class Classe_Rel_Ordem_Coleta
     Inherits JaltaRio_Classe_Dados.BindableBase
 
-    Public ReadOnly Property Detalhe_Transportadora As New Detalhes_Sub_Tabela(Of Cli_For)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
+    Public ReadOnly Property Detalhe_Transportadora As New Detalhes_Sub_Tabela(Of View_Frete_Transporte_Transportadora)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
     Public ReadOnly Property Detalhe_Frete As New Detalhes_Sub_Tabela(Of Frete)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
 
     ''' <summary>The orders the list can take (the screen's list box).</summary>
