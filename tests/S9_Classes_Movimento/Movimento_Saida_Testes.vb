@@ -579,6 +579,28 @@ Public Class Movimento_Saida_Testes
     End Sub
 
     ''' <summary>
+    ''' A customer with no carrier made a carrier from the sale's delivery panel ("cadastrar uma nova transportadora"): the
+    ''' carriers' register gets a carrier of his name and documents whose customer is he, and he and the delivery take its key.
+    ''' </summary>
+    <Fact>
+    Public Sub Transportadora_Cadastrada_Do_Cliente_Vai_Ao_Cadastro_De_Transportadoras()
+        Dim Entrega As Classe_Movimento_Entrega = Nothing
+        Dim Erro As String = Nothing
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Venda As New Classe_Movimento_Saida_Tela_Saida(True)
+                Venda.Nova_Linha()
+                Entrega = Venda.Controlador_Movimento_Entrega
+                Erro = Entrega.Buscar_Transportadora_Erro(7).Result
+            End Sub, New Dictionary(Of String, IEnumerable) From {
+                {"Cli_For", {New Cli_For With {.Ordem = 7, .Codigo = "70", .Nome = "Cliente C", .Fisica_Juridica = "J", .CNPJ = "11222333000181"}}}})
+        Assert.Equal("", Erro)
+        Dim Frete = Servidor.Inserida("Frete"), Dados = Servidor.Inserida("Frete_Transportadora")
+        Assert.Equal({"Cliente C", "T", "7", "11222333000181"}, {Frete("Nome"), Frete("Tipo_Transporte"), Dados("Ordem_Cli_For"), Dados("CNPJ")}.Select(Function(V) CStr(V)))
+        Assert.Equal({CStr(Frete("Ordem")), CStr(Frete("Ordem"))}, {CStr(Servidor.Atualizada("Cli_For")("@0")), CStr(Entrega.Linha.Ordem_Transportadora)})
+    End Sub
+
+    ''' <summary>
     ''' A sale with no customer, sellers or commissioned, new or read again, holds them as empty rows, which the screen's
     ''' item header reads when it is built and to start the item after P1 (Confirma_Prod_Serv).
     ''' </summary>

@@ -251,18 +251,25 @@ Public Class Classe_Movimento_Entrega
     End Function
 
     ''' <summary>
-    ''' Makes the customer/supplier of the key its own carrier (its register becomes the carrier's) and
-    ''' the delivery's carrier; the error met, or "" when done.
+    ''' Registers a carrier of the customer/supplier of the key (the carriers' register, of the next code, with his name,
+    ''' documents and address and him as its customer), makes it his carrier and the delivery's; the error met, or "" when done.
     ''' </summary>
     Public Function Buscar_Transportadora_Erro(Ordem_Cli_For As Integer) As Task(Of String)
         Try
+            Dim Cadastro As New Classe_Frete_Transportadora(False)
             Using Contexto As New S9DbContext(S9DbContext.Conexao)
                 Dim Pessoa = Contexto.Set(Of Cli_For)().FirstOrDefault(Function(C) C.Ordem = Ordem_Cli_For)
                 If Pessoa Is Nothing Then Return Task.FromResult("Cliente/Fornecedor não encontrado.")
-                Pessoa.Ordem_Transportadora = Pessoa.Ordem
+                Cadastro.Nova_Linha()
+                Cadastro.Proximo_Codigo(Cadastro.Tipo_Transporte)
+                Cadastro.Linha.Nome = Pessoa.Nome
+                JaltaRio_Funcoes.Objetos.Transfere_Dados(Pessoa, Cadastro.Controlador_Transportadora.Linha, Somente:={"Fisica_Juridica", "CPF", "CNPJ", "CEP", "Endereco", "Numero", "Complemento", "Bairro", "Cidade", "Estado"})
+                Cadastro.Controlador_Transportadora.Linha.Ordem_Cli_For = Pessoa.Ordem
+                Cadastro.Gravar_Linha()
+                Pessoa.Ordem_Transportadora = Cadastro.Linha.Ordem
                 Contexto.SaveChanges()
             End Using
-            Detalhe_Transportadora.Valor_Salvar = Ordem_Cli_For
+            Detalhe_Transportadora.Valor_Salvar = Cadastro.Linha.Ordem
             Return Task.FromResult("")
         Catch ex As Exception
             Return Task.FromResult(ex.Message)
