@@ -542,6 +542,23 @@ Public Class Movimento_Saida_Testes
     End Sub
 
     ''' <summary>
+    ''' The delivery panel's pick of a customer/supplier takes the carrier registered with it (carrier T1, Frete 4, is customer
+    ''' 7's), shown by its code and name, not the customer's own usual carrier (2).
+    ''' </summary>
+    <Fact>
+    Public Sub Cliente_Escolhido_Na_Entrega_Da_A_Transportadora_Cadastrada_Com_Ele()
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Entrega = New Classe_Movimento_Saida_Tela_Saida().Controlador_Movimento_Entrega
+                Entrega.Detalhe_Transportadora.Valor_Salvar = Entrega.Existe_Transportadora_Atraves_Cli_For(7)
+                Assert.Equal({"4", "401 - T1"}, {CStr(Entrega.Linha.Ordem_Transportadora), Entrega.Detalhe_Transportadora.Detalhe})
+            End Sub, New Dictionary(Of String, IEnumerable) From {
+                {"Cli_For", {New Cli_For With {.Ordem = 7, .Ordem_Transportadora = 2}}},
+                {"Frete_Transportadora", {New Frete_Transportadora With {.Ordem_Frete = 4, .Ordem_Cli_For = 7}}},
+                {"View_Frete_Transporte_Transportadora", {New View_Frete_Transporte_Transportadora With {.Ordem = 4, .Codigo = "401", .Nome = "T1", .Ordem_Cli_For = 7}}}})
+    End Sub
+
+    ''' <summary>
     ''' Two sales in a row on one controller, each with a delivery the panel writes before the sale's first F2 (10,00, then
     ''' 7,00): the sale's save makes the delivery the sale's, the next sale starts with none, and sale 1 read again shows its own.
     ''' </summary>

@@ -243,10 +243,10 @@ Public Class Classe_Movimento_Entrega
     End Sub
 
 #Region "Transportadora do cliente"
-    ''' <summary>The carrier linked to the customer/supplier of the key (its Ordem_Transportadora; 0 when none).</summary>
+    ''' <summary>The carrier linked to the customer/supplier of the key (the carrier registered with it, Frete_Transportadora.Ordem_Cli_For; 0 when none).</summary>
     Public Function Existe_Transportadora_Atraves_Cli_For(Ordem_Cli_For As Integer) As Integer
         Using Contexto As New S9DbContext(S9DbContext.Conexao)
-            Return Contexto.Set(Of Cli_For)().Where(Function(C) C.Ordem = Ordem_Cli_For).Select(Function(C) C.Ordem_Transportadora).FirstOrDefault()
+            Return Contexto.Set(Of Frete_Transportadora)().Where(Function(T) T.Ordem_Cli_For = Ordem_Cli_For).Select(Function(T) T.Ordem_Frete).FirstOrDefault()
         End Using
     End Function
 
