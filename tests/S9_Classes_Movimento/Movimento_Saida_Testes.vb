@@ -542,6 +542,22 @@ Public Class Movimento_Saida_Testes
     End Sub
 
     ''' <summary>
+    ''' A customer chosen on a sale with the settings as they come: the sale screens' handler (Concluiu_Acha1_Cli_For) compares
+    ''' who pays the freight (FRETE_PAGO_POR) with the option's code and the customer's freight with "N", before its delivery
+    ''' takes the customer's carrier; the settings start at "Sem opção".
+    ''' </summary>
+    <Fact>
+    Public Sub Cliente_Da_Venda_Compara_Quem_Paga_O_Frete_Com_As_Configuracoes_Iniciais()
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Configuracoes = New Classe_Movimento_Saida_Tela_Saida().Configuracoes_Movimento
+                Dim Cliente As New Cli_For With {.Frete = "N"}
+                Assert.True(Configuracoes.FRETE_PAGO_POR = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Movimento.Configuracao.Saida.Opcoes_Frete_Pago_Por.Sem_Opcao))
+                Assert.True(Cliente.Frete = "N")
+            End Sub)
+    End Sub
+
+    ''' <summary>
     ''' The delivery panel's pick of a customer/supplier takes the carrier registered with it (carrier T1, Frete 4, is customer
     ''' 7's), shown by its code and name, not the customer's own usual carrier (2).
     ''' </summary>

@@ -347,12 +347,12 @@ Public Class Cli_For
         End Set
     End Property
 
-    Private _Frete As Decimal
-    Public Property Frete As Decimal
+    Private _Frete As String
+    Public Property Frete As String
         Get
             Return _Frete
         End Get
-        Set(value As Decimal)
+        Set(value As String)
             SetProperty(_Frete, value)
         End Set
     End Property

@@ -577,9 +577,10 @@ Public Class Classe_Configuracoes_Tela_Saida
         End Set
     End Property
 
+    ''' <summary>Who pays a sale's freight (Opcoes_Frete_Pago_Por's code, compared as a number): Sem_Opcao until another is chosen.</summary>
     Public Property FRETE_PAGO_POR As String
         Get
-            Return Ler("")
+            Return Ler("0")
         End Get
         Set(value As String)
             Gravar_Campo(value)
