@@ -510,7 +510,8 @@ Partial Public Class DeliveryAddressView
     ''' </summary>
     Private Sub Confirmar_Frete(Frete_Selecionado As View_Frete_Simples)
         _Controlador_Movimento_Entrega.Transporte_Selecionado = Frete_Selecionado
-        If _Controlador_Movimento_Entrega.Linha IsNot Nothing Then _Controlador_Movimento_Entrega.Linha.Ordem_Frete = Frete_Selecionado.Ordem
+        ' A carrier confirmed by its own button comes with its key as Ordem_Frete only: the carrier is the delivery's freight.
+        If _Controlador_Movimento_Entrega.Linha IsNot Nothing Then _Controlador_Movimento_Entrega.Linha.Ordem_Frete = If(Frete_Selecionado.Ordem = 0, Frete_Selecionado.Ordem_Frete, Frete_Selecionado.Ordem)
         If Frete_Selecionado.Tipo_Transporte = Ex_Enumeradores.Ler_Codigo(Tipo_Transporte.Transportadora) Then _Controlador_Movimento_Entrega.Detalhe_Transportadora.Valor_Salvar = Frete_Selecionado.Ordem_Frete
         _Controlador_Movimento_Entrega.Valor_Frete_Selecionado = Frete_Selecionado.Valor_Frete
         _Controlador_Movimento_Entrega.Gravar_Dados_Movimento()
