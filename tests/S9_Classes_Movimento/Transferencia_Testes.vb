@@ -106,6 +106,22 @@ Public Class Transferencia_Testes
         Assert.Equal(CStr(Servidor.Inserida("Movimento")("Sequencia")), CStr(Servidor.Inserida("Movimento_Transferencias")("Numero")))
     End Sub
 
+    ''' <summary>
+    ''' Each branch numbers its own transfers: "1" typed at branch 3 is looked up among the effected transfers to 3 not yet
+    ''' received, as the receiving's search lists them, not among all.
+    ''' </summary>
+    <Fact>
+    Public Sub Numero_Digitado_E_Procurado_Entre_As_Transferencias_Para_A_Filial()
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Receber As New Classe_Transferencia_Entre_Filiais_Receber_Transferencia
+                Receber.Detalhes_Transferencia.Valor_Chave = "1"
+            End Sub)
+        Dim Busca = Servidor.Comandos.FindIndex(Function(C) C.Contains("[Movimento_Transferencias]"))
+        Assert.Matches("\[Ordem_Filial_Para\] = @p__linq__", Servidor.Comandos(Busca))
+        Assert.Contains(3, Servidor.Valores(Busca).Values)
+    End Sub
+
     ''' <summary>Received with supplier 77 chosen, the entry is looked up as 77's, not as the transfer movement's own customer (55).</summary>
     <Fact>
     Public Sub Transferencia_Recebida_E_Do_Fornecedor_Escolhido()

@@ -72,8 +72,11 @@ Public Class Classe_Transferencia_Entre_Filiais_Receber_Transferencia
         End Get
     End Property
 
-    ''' <summary>The transfer chosen, by its number; Valor_Salvar is the transfer's movement.</summary>
-    Public ReadOnly Property Detalhes_Transferencia As New Detalhes_Sub_Tabela(Of Movimento_Transferencias)(S9DbContext.Conexao, "Numero", "Descricao", "Ordem_Movimento")
+    ''' <summary>
+    ''' The transfer chosen, by its number among those the search lists (each branch numbers its own); Valor_Salvar is
+    ''' the transfer's movement.
+    ''' </summary>
+    Public ReadOnly Property Detalhes_Transferencia As New Detalhes_Sub_Tabela(Of Movimento_Transferencias)(S9DbContext.Conexao, "Numero", "Descricao", "Ordem_Movimento", Filtro:=A_Receber())
 
     ''' <summary>The entry operation of the receiving.</summary>
     Public ReadOnly Property Detalhe_Operacao_Entrada As New Detalhes_Sub_Tabela(Of Operacoes)(S9DbContext.Conexao, "Codigo", "Nome", "Ordem")
@@ -257,11 +260,16 @@ Public Class Classe_Transferencia_Entre_Filiais_Receber_Transferencia
         MyBase.Pesquisar()
     End Sub
 
-    Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
+    ''' <summary>The effected transfers to this branch not yet received.</summary>
+    Private Shared Function A_Receber() As Linq.Expressions.Expression(Of Func(Of Movimento_Transferencias, Boolean))
         Dim Efetivada = Classe_Movimento_Transferencias.Codigo(Enumerador.Situacao_Transferencia.Efetivada)
         Dim Filial = If(Ambiente.Filial_Atual.Instancia Is Nothing, 0, CInt(Ambiente.Filial_Atual.Instancia.Ordem))
+        Return Function(T) T.Situacao = Efetivada AndAlso T.Ordem_Filial_Para = Filial AndAlso T.Ordem_Movimento_Entrada = 0
+    End Function
+
+    Public Overrides Function Monta_Query_Pro(Contexto_Pesquisa As S9DbContext) As IQueryable
         Dim Texto = _Texto_Pesquisa
-        Dim Consulta = Contexto_Pesquisa.Set(Of Movimento_Transferencias)().Where(Function(T) T.Situacao = Efetivada AndAlso T.Ordem_Filial_Para = Filial AndAlso T.Ordem_Movimento_Entrada = 0)
+        Dim Consulta = Contexto_Pesquisa.Set(Of Movimento_Transferencias)().Where(A_Receber())
         If Texto <> "" Then Consulta = Consulta.Where(Function(T) T.Numero.Contains(Texto) OrElse T.Descricao.Contains(Texto))
         Return Consulta.OrderByDescending(Function(T) T.Ordem).ToList().
             Select(Function(T) New Movimento_Transferencia_Detalhes With {.Ordem = T.Ordem, .Numero = T.Numero, .Ordem_Movimento = T.Ordem_Movimento, .Descricao = T.Descricao, .Situacao = T.Situacao, .Data = T.Data_Transferencia}).AsQueryable()
