@@ -82,7 +82,8 @@ Public MustInherit Class Detalhes_Sub_Tabela
             Return _Valor_Chave
         End Get
         Set(value As Object)
-            If TypeOf value Is String Then value = CStr(value).Trim()
+            ' A box emptied gives no key (Nothing), as a key never given.
+            If TypeOf value Is String Then value = If(CStr(value).Trim() = "", Nothing, CStr(value).Trim())
             Dim Mudou = Not Object.Equals(_Valor_Chave, value)
             _Valor_Chave = value
             If Not Desabilita_Buscas AndAlso Mudou Then
