@@ -3,11 +3,11 @@
 ''' </summary>
 Public Class Classe_Enumeradores
 
-    ''' <summary>The kind of content stored in a document.</summary>
+    ''' <summary>The kind of content stored in a document, by the number the documents store (Classe_Documentos.Tipo_Stream_Do_Arquivo).</summary>
     Public Enum Tipo_Stream
-        Imagem
-        PDF
-        RTF
+        Imagem = 9999
+        PDF = 512
+        RTF = 8
     End Enum
 
 End Class
