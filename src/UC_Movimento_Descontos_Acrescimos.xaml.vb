@@ -266,6 +266,7 @@ Partial Public Class UC_Movimento_Descontos_Acrescimos
                 Novo_Linha_Item.Preco_Unitario = It.Preco_Unitario
                 Novo_Linha_Item.Linha_Banco_Dados.Utilizou_Preco_Promocional = It.Linha_Banco_Dados.Utilizou_Preco_Promocional
                 Novo_Linha_Item.Linha_Banco_Dados.Tipo = It.Linha_Banco_Dados.Tipo
+                Novo_Linha_Item.Linha_Banco_Dados.Codigo = It.Linha_Banco_Dados.Codigo
                 Novos_itens.Add(Novo_Linha_Item)
             Next
 

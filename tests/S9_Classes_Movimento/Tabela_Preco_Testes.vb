@@ -60,6 +60,50 @@ Public Class Tabela_Preco_Testes
     End Sub
 
     ''' <summary>
+    ''' A sale on table 2 with P1 (5) typed at 35,00 and P2 (6) at its promotion's 8,00, its table changed to 1, where P1 costs 40,00
+    ''' and runs a 28,00 promotion: P1 takes 28,00, marked promotional, as typed on table 1; P2 keeps its price.
+    ''' </summary>
+    <Fact>
+    Public Sub Venda_Com_Tabela_Trocada_Toma_O_Preco_Promocional_Da_Nova_Tabela()
+        Dim Digitado = Item(5, 35D)
+        Dim Promocional = Item(6, 8D, True)
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Venda As New Classe_Movimento_Saida_Tela_Saida
+                Venda.Linha = New Movimento With {.Ordem_Tabela_Preco = 2}
+                Venda.Controlador_Itens.Lista_Adiciona_Linha(Digitado)
+                Venda.Controlador_Itens.Lista_Adiciona_Linha(Promocional)
+                Venda.Linha.Ordem_Tabela_Preco = 1
+            End Sub, New Dictionary(Of String, IEnumerable) From {
+                {"Prod_Serv_Precos", {New Prod_Serv_Precos With {.Ordem_Prod_Serv = 5, .Ordem_Tabela_Preco = 1, .Preco = 40D}}},
+                {"Prod_Serv_Promocao", {New Prod_Serv_Promocao With {.Ordem_Prod_Serv = 5, .Ordem_Tabela_Preco = 1, .Ordem_Filial = 3, .Preco = 28D}}}})
+
+        Assert.Equal(28D, Digitado.Preco_Unitario)
+        Assert.True(Digitado.Linha_Banco_Dados.Utilizou_Preco_Promocional)
+        Assert.Equal(8D, Promocional.Preco_Unitario)
+    End Sub
+
+    ''' <summary>
+    ''' 5 % over a sale with P1 at its promotion, checked on the discount screen's copies of the items: under "Lançar desconto na
+    ''' diferença" it is accepted (it falls on the other items); under "Não permitir desconto" it is refused, naming P1.
+    ''' </summary>
+    <Fact>
+    Public Sub Desconto_Sobre_Venda_Com_Item_Promocional_Segue_A_Configuracao()
+        Dim Promocional = Item(5, 28D, True)
+        Promocional.Linha_Banco_Dados.Codigo = "P1"
+        Dim Copias = {Promocional, Item(6, 10D)}
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Venda As New Classe_Movimento_Saida_Tela_Saida
+                Venda.Configuracoes_Movimento.DESCONTO_PRECOS_PROMOCIONAIS = Enumerador.Movimento.Desconto_Precos_Promocionais.Lancar_Desconto_Na_Diferenca
+                Venda.Controlador_Itens.Valida_Desconto_Lancado(Tipo_Item_Desconto_Acrescimo.Geral, 1D, 5, Copias)
+                Venda.Configuracoes_Movimento.DESCONTO_PRECOS_PROMOCIONAIS = Enumerador.Movimento.Desconto_Precos_Promocionais.Nao_Permitir_Desconto
+                Dim Recusa = Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Incorreto)(Sub() Venda.Controlador_Itens.Valida_Desconto_Lancado(Tipo_Item_Desconto_Acrescimo.Geral, 1D, 5, Copias))
+                Assert.Equal("O item P1 está com preço promocional e não aceita desconto.", Recusa.Message)
+            End Sub)
+    End Sub
+
+    ''' <summary>
     ''' The sale start's price table list gives the start's Ordem_Tabela_Preco, which the new sale takes, the entry picked
     ''' by its SelectedValuePath: the Ordem of the table among the entries TabelaCombo lists.
     ''' </summary>

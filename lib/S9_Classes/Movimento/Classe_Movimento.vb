@@ -611,7 +611,10 @@ Public MustInherit Class Classe_Movimento
     ''' <summary>Set while the movement search is used to bring another movement's items into this one.</summary>
     Public Property Busca_Importacao_Itens As Boolean
 
-    ''' <summary>Gives the movement's items the prices of the price table given (items whose product has no price there keep theirs).</summary>
+    ''' <summary>
+    ''' Gives the movement's items the prices of the price table given (items whose product has no price there keep theirs); a
+    ''' sale's items take a promotion of the table running today, as an item typed on it does (Movimento_Item.Acha_Produto).
+    ''' </summary>
     Public Sub Aplicar_Tabela_Preco(Ordem_Tabela_Preco As Integer)
         If Ordem_Tabela_Preco = 0 Then Exit Sub
         Dim Itens = Controlador_Itens.Lista_Sem_Excluidos
@@ -622,16 +625,23 @@ Public MustInherit Class Classe_Movimento
             Precos = Contexto.Set(Of Prod_Serv_Precos)().Where(Function(P) P.Ordem_Tabela_Preco = Ordem_Tabela_Preco AndAlso Produtos.Contains(P.Ordem_Prod_Serv)).
                         ToList().GroupBy(Function(P) P.Ordem_Prod_Serv).ToDictionary(Function(G) G.Key, Function(G) G.First().Preco)
         End Using
-        Aplicar_Precos(Itens, Precos, Ordem_Tabela_Preco)
+        Dim Promocoes As New Dictionary(Of Integer, Decimal)
+        Dim Prod_Serv As New Classe_ProdServ
+        For Each Produto In If(Itens.OfType(Of Movimento_Item_Saida)().Any(), Produtos, New List(Of Integer))
+            Prod_Serv.Buscar_Preco(Produto, Ordem_Tabela_Preco, True)
+            If Prod_Serv.Controlador_Precos.Preco_Promocional Then Promocoes.Add(Produto, Prod_Serv.Controlador_Precos.Preco_Buscado)
+        Next
+        Aplicar_Precos(Itens, Precos, Ordem_Tabela_Preco, Promocoes)
     End Sub
 
-    ''' <summary>Gives each item the price of its product in Precos (a promotional price is kept).</summary>
-    Public Shared Sub Aplicar_Precos(Itens As IEnumerable(Of Movimento_Item), Precos As IDictionary(Of Integer, Decimal), Ordem_Tabela_Preco As Integer)
+    ''' <summary>Gives each item the price of its product in Promocoes, marked promotional, or else in Precos (a promotional price is kept).</summary>
+    Public Shared Sub Aplicar_Precos(Itens As IEnumerable(Of Movimento_Item), Precos As IDictionary(Of Integer, Decimal), Ordem_Tabela_Preco As Integer, Optional Promocoes As IDictionary(Of Integer, Decimal) = Nothing)
         For Each Item In Itens
             Dim Linha_Item = Item.Linha_Banco_Dados
             If Linha_Item.Utilizou_Preco_Promocional OrElse Not Linha_Item.Ordem_Prod_Serv.HasValue Then Continue For
             Dim Preco As Decimal
-            If Not Precos.TryGetValue(Linha_Item.Ordem_Prod_Serv.Value, Preco) Then Continue For
+            Linha_Item.Utilizou_Preco_Promocional = Promocoes IsNot Nothing AndAlso Promocoes.TryGetValue(Linha_Item.Ordem_Prod_Serv.Value, Preco)
+            If Not Linha_Item.Utilizou_Preco_Promocional AndAlso Not Precos.TryGetValue(Linha_Item.Ordem_Prod_Serv.Value, Preco) Then Continue For
             Linha_Item.Ordem_Tabela_Preco = Ordem_Tabela_Preco
             Item.Preco_Unitario = Preco
         Next

@@ -264,7 +264,8 @@ Public MustInherit Class Classe_Movimento_Item
     ''' <summary>
     ''' Checks a discount informed for the whole movement (products, services or both) against the
     ''' items it falls on: an item whose product limits its discount refuses a larger percentage.
-    ''' Promotional prices take no further discount.
+    ''' Promotional prices take no further discount: under "Lançar desconto na diferença" the discount falls on the other
+    ''' items (the screen leaves the promotional ones out of its base); otherwise it is refused.
     ''' </summary>
     Public Sub Valida_Desconto_Lancado(Tipo As Tipo_Item_Desconto_Acrescimo, Valor As Decimal, Percentual As Decimal, Itens As IEnumerable(Of Movimento_Item))
         If Percentual <= 0 Then Exit Sub
@@ -273,6 +274,7 @@ Public MustInherit Class Classe_Movimento_Item
             If Tipo = Tipo_Item_Desconto_Acrescimo.Produto AndAlso E_Servico(Item) Then Continue For
             If Tipo = Tipo_Item_Desconto_Acrescimo.Servico AndAlso Not E_Servico(Item) Then Continue For
             If Item.Linha_Banco_Dados.Utilizou_Preco_Promocional Then
+                If Controlador_Movimento IsNot Nothing AndAlso Controlador_Movimento.Limite_Desconto_Preco_Promocional = Enumerador.Movimento.Desconto_Precos_Promocionais.Lancar_Desconto_Na_Diferenca Then Continue For
                 Throw New Campo_Incorreto(Nome_Campo, "O item " & Item.Linha_Banco_Dados.Codigo & " está com preço promocional e não aceita desconto.")
             End If
             If Item.Linha_Banco_Dados.Limita_Desconto AndAlso Percentual > Item.Linha_Banco_Dados.Desconto_Maximo Then
