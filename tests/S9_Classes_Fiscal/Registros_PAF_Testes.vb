@@ -28,7 +28,7 @@ Public Class Registros_PAF_Testes
             {"Cli_For", {New Cli_For With {.Ordem = 5, .Inscricao_Municipal = "998877"}}},
             {"Financeiro_Formas_Recebimento_Pagamento_v2 JOIN", {New Financeiro_Formas_Recebimento_Pagamento_v2 With {.Ordem = 1, .Ordem_Movimento = 7, .Data = #5/10/2026#, .Dinheiro_Valor = 60D, .Troco = 10D},
                                                                  New Financeiro_Formas_Recebimento_Pagamento_v2 With {.Ordem = 2, .Ordem_Movimento = 8, .Data = #5/10/2026#}}},
-            {"Financeiro_Contas", {New Financeiro_Contas With {.Ordem_Formas_Recebimento_Pagamento = 2, .Tipo = CStr(Ex_Enumeradores.Ler_Codigo(Tipos_Conta.Cart_o_de_Cr_dito)), .Valor_Total = 123.45D}}},
+            {"Financeiro_Contas", {New Financeiro_Contas With {.Ordem_Formas_Recebimento_Pagamento_Origem = 2, .Tipo = CStr(Ex_Enumeradores.Ler_Codigo(Tipos_Conta.Cart_o_de_Cr_dito)), .Valor_Total = 123.45D}}},
             {"Movimento_Documentos_Fiscais", {New Movimento_Documentos_Fiscais With {.Ordem_Movimento = 7, .Modelo = "2D"}, New Movimento_Documentos_Fiscais With {.Ordem_Movimento = 8, .Modelo = "2D"}}},
             {"Unidades_Venda", {New Unidades_Venda With {.Ordem = 1, .Codigo = "UN"}}},
             {"Prod_Serv_Precos", {New Prod_Serv_Precos With {.Ordem_Prod_Serv = 9, .Preco = 12.5D}, New Prod_Serv_Precos With {.Ordem_Prod_Serv = 10, .Preco = 3D}}},
@@ -48,7 +48,7 @@ Public Class Registros_PAF_Testes
         Next
         Try
             Consultas_Traduzidas_Testes.Servidor(Sub()
-                                                     S9_Ambiente.Ambiente.Filial_Atual.Instancia = New Filiais With {.Ordem = 3, .CNPJ = "12.345.678/0001-90", .IE = "110042490114",
+                                                     S9_Ambiente.Ambiente.Filial_Atual.Instancia = New Filiais With {.Ordem = 3, .CNPJ = "12.345.678/0001-90", .IE = "110.042.490.114",
                                                                                                                   .Razao_Social = "Loja Um Ltda", .UF = "SP", .Ordem_Cli_For = 5}
                                                      Controlador.Gerar_Arquivo()
                                                  End Sub, Linhas)

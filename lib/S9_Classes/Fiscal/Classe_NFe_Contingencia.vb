@@ -31,9 +31,9 @@ Public Class Classe_NFe_Contingencia
         End Get
     End Property
 
-    ''' <summary>"65" for the NFC-e, "55" for the NF-e.</summary>
+    ''' <summary>"65" for the NFC-e (the kinds Classe_Movimento_Documentos_Fiscais.Modelo_De gives it for), "55" for the NF-e.</summary>
     Public Shared Function Modelo_Documento(Identificacao_Documento As Identificacao_Documento) As String
-        Return If(Identificacao_Documento = Identificacao_Documento.NFCe, "65", "55")
+        Return If(Classe_Movimento_Documentos_Fiscais.Modelo_De(Identificacao_Documento) = "65", "65", "55")
     End Function
 
     Private Shared Function Ordem_Filial_Atual() As Integer

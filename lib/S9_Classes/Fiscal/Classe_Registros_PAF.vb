@@ -95,17 +95,17 @@ Public Class Classe_Registros_PAF
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
             RaiseEvent Mensagem("Lendo a filial...")
             Dim IM = Contexto.Set(Of Cli_For)().AsNoTracking().Where(Function(C) C.Ordem = Filial.Ordem_Cli_For).Select(Function(C) C.Inscricao_Municipal).FirstOrDefault()
-            Linhas.Add("U1" & CNPJ & Texto(Filial.IE, 14) & Texto(IM, 14) & Texto(Filial.Razao_Social, 50))
+            Linhas.Add("U1" & CNPJ & Texto(Somente_Numeros(Filial.IE), 14) & Texto(Somente_Numeros(IM), 14) & Texto(Filial.Razao_Social, 50))
 
             RaiseEvent Mensagem("Lendo as vendas do período...")
             Dim Recebimentos = Classe_Vendas_Tipo_Recebimento_Relatorio.Recebimentos_Vendas(Contexto, Filial.Ordem, 0, Data_Inicial.Value, Data_Final.Value)
             Dim Ordens = Recebimentos.Select(Function(R) R.Ordem).ToList(), Movimentos = Recebimentos.Select(Function(R) R.Ordem_Movimento).ToList()
-            Dim Contas = Contexto.Set(Of Financeiro_Contas)().AsNoTracking().Where(Function(C) Ordens.Contains(C.Ordem_Formas_Recebimento_Pagamento)).ToList()
+            Dim Contas = Classe_Vendas_Tipo_Recebimento_Relatorio.Contas_Recebimentos(Contexto, Ordens)
             ' The kind of document of each sale: 1 a fiscal coupon (model 2D), 3 a note (other models), 2 none (a non-fiscal voucher).
             Dim Modelos = Contexto.Set(Of Movimento_Documentos_Fiscais)().AsNoTracking().Where(Function(D) Movimentos.Contains(D.Ordem_Movimento)).ToList()
             Dim Tipo_Documento = Function(Ordem As Integer) If(Modelos.Where(Function(D) D.Ordem_Movimento = Ordem).Select(Function(D) If(D.Modelo = "2D", "1", "3")).FirstOrDefault(), "2")
             For Each Dia In Recebimentos.GroupBy(Function(R) New With {Key .Data = R.Data.Value.Date, Key .Tipo = Tipo_Documento(R.Ordem_Movimento)}).OrderBy(Function(D) D.Key.Data).ThenBy(Function(D) D.Key.Tipo)
-                For Each Forma In Classe_Vendas_Tipo_Recebimento_Relatorio.Totalizar(Dia, Contas.Where(Function(C) Dia.Any(Function(R) R.Ordem = C.Ordem_Formas_Recebimento_Pagamento)))
+                For Each Forma In Classe_Vendas_Tipo_Recebimento_Relatorio.Totalizar(Dia, Contas.Where(Function(C) Dia.Any(Function(R) R.Ordem = C.Ordem_Formas_Recebimento_Pagamento_Origem)))
                     Linhas.Add("A2" & Dia.Key.Data.ToString("yyyyMMdd") & Texto(Forma.Tipo, 25) & Dia.Key.Tipo & Valor(Forma.Valor, 12, 2))
                 Next
             Next

@@ -75,6 +75,15 @@ Public Class Classe_Vendas_Tipo_Recebimento_Relatorio
                 Select R).ToList()
     End Function
 
+    ''' <summary>
+    ''' The accounts the settlements Ordens made (cheques, card slips, installments: tied to the settlement as their origin,
+    ''' and still so once received later), not the credit a settlement leaves the customer (a payable).
+    ''' </summary>
+    Public Shared Function Contas_Recebimentos(Contexto As S9DbContext, Ordens As List(Of Integer)) As List(Of Financeiro_Contas)
+        Dim Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber)
+        Return Contexto.Set(Of Financeiro_Contas)().AsNoTracking().Where(Function(C) Ordens.Contains(C.Ordem_Formas_Recebimento_Pagamento_Origem) AndAlso C.Pagar_Receber = Receber).ToList()
+    End Function
+
     ''' <summary>Validates the filters and reads what the sales received; Pesquisa_Concluida follows (with the error, if any).</summary>
     Public Sub Pesquisar_Vendas_Tipo()
         Validar()
@@ -83,7 +92,7 @@ Public Class Classe_Vendas_Tipo_Recebimento_Relatorio
             Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
                 Dim Recebimentos = Recebimentos_Vendas(Contexto, Ordem(Detalhe_Filial), Ordem(Detalhe_Caixa), Data_Inicial.Value, Data_Final.Value)
                 Dim Ordens = Recebimentos.Select(Function(R) R.Ordem).ToList()
-                Dim Contas = Contexto.Set(Of Financeiro_Contas)().AsNoTracking().Where(Function(C) Ordens.Contains(C.Ordem_Formas_Recebimento_Pagamento)).ToList()
+                Dim Contas = Contas_Recebimentos(Contexto, Ordens)
                 Linhas = Totalizar(Recebimentos, Contas)
             End Using
         Catch ex As Exception
