@@ -83,7 +83,7 @@ Public Class Classe_Vendas_Por_Tipo_De_Recebimento_Por_Vendedor
         Dim Linhas As New List(Of Linha_Tipo_Recebimento_Vendedor)
         For Each Do_Vendedor In Recebimentos.GroupBy(Function(R) R.Item1).OrderBy(Function(G) G.Key)
             Dim Ordens = Do_Vendedor.Select(Function(R) R.Item2.Ordem).ToList()
-            Dim Tipos = Classe_Vendas_Tipo_Recebimento_Relatorio.Totalizar(Do_Vendedor.Select(Function(R) R.Item2), Contas.Where(Function(C) Ordens.Contains(C.Ordem_Formas_Recebimento_Pagamento)))
+            Dim Tipos = Classe_Vendas_Tipo_Recebimento_Relatorio.Totalizar(Do_Vendedor.Select(Function(R) R.Item2), Contas.Where(Function(C) Ordens.Contains(C.Ordem_Formas_Recebimento_Pagamento_Origem)))
             If Layout = Layout_Tipo_Recebimento_Vendedor.Resumido Then
                 If Tipos.Count > 0 Then Linhas.Add(New Linha_Tipo_Recebimento_Vendedor With {.Vendedor = Do_Vendedor.Key, .Tipo = "Total", .Valor = Tipos.Sum(Function(T) T.Valor), .Percentual = 100D})
             Else
@@ -118,7 +118,7 @@ Public Class Classe_Vendas_Por_Tipo_De_Recebimento_Por_Vendedor
                 Nomes = Contexto.Set(Of Funcionarios)().Where(Function(F) Ordens_Vendedores.Contains(F.Ordem)).Select(Function(F) New With {F.Ordem, F.Nome}).ToList().ToDictionary(Function(F) F.Ordem, Function(F) F.Nome)
             End If
             Dim Ordens = Lidos.Select(Function(L) L.R.Ordem).ToList()
-            Dim Contas = Contexto.Set(Of Financeiro_Contas)().AsNoTracking().Where(Function(C) Ordens.Contains(C.Ordem_Formas_Recebimento_Pagamento)).ToList()
+            Dim Contas = Classe_Vendas_Tipo_Recebimento_Relatorio.Contas_Recebimentos(Contexto, Ordens)
             Linhas = Totalizar(Lidos.Select(Function(L) Tuple.Create(If(Nomes.ContainsKey(L.Vendedor), Nomes(L.Vendedor), CStr(L.Vendedor)), L.R)), Contas, Tipo_Layout)
         End Using
         Abrir_Relatorio()
