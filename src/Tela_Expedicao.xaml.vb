@@ -541,6 +541,8 @@ Partial Public Class DockedScreen2
         If e.Key = Key.Enter Or e.Key = Key.Tab Then
             If Not String.IsNullOrEmpty(Campo_Insere_Codigo.Text) Then
                 e.Handled = True
+                ' The typed code goes to the line first (the box gives its text on leaving), as the lot and serial boxes do.
+                Campo_Insere_Codigo.GetBindingExpression(TextBox.TextProperty).UpdateSource()
                 If Localiza_Produto() Then
                     Select Case Controlador.Controlador_Movimento.Controlador_Itens.Linha.Linha_Banco_Dados.Tipo
                         Case Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Serie)
@@ -610,6 +612,8 @@ Partial Public Class DockedScreen2
         If e.Key = Key.Enter Or e.Key = Key.Tab Then
             If Not String.IsNullOrEmpty(Campo_Visualizar_Codigo.Text) Then
                 e.Handled = True
+                ' The typed code goes to the line first (the box gives its text on leaving), as the lot and serial boxes do.
+                Campo_Visualizar_Codigo.GetBindingExpression(TextBox.TextProperty).UpdateSource()
                 If Localiza_Produto() Then
                     Select Case Controlador.Controlador_Movimento.Controlador_Itens.Linha.Linha_Banco_Dados.Tipo
                         Case Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Serie)

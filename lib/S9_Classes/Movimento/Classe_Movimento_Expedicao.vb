@@ -148,6 +148,8 @@ Public Class Classe_Movimento_Expedicao
     ''' follows.
     ''' </summary>
     Public Sub Confirmar_Item_Conferencia(Item As Movimento_Item)
+        ' Read or refused, the next code starts on a blank line: the code boxes are bound to the current line's code.
+        _Controlador_Movimento.Controlador_Itens.Nova_Linha()
         Dim Itens = Itens_Produtos()
         If Item Is Nothing OrElse Not Itens.Contains(Item) Then Throw New Campo_Incorreto("Item Inexistente", "Informe um produto desta saída.")
         Dim Dados = Item.Linha_Banco_Dados
@@ -192,7 +194,6 @@ Public Class Classe_Movimento_Expedicao
         _Qtde_Lida(Item) = Lida + Qtde
         If _Qtde_Lida(Item) >= Dados.Quantidade Then Dados.Conferido_Expedicao = True
         _Controlador_Movimento.Linha.Situacao_Expedicao = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Movimento.Situacao_Expedicao.Conferido))
-        _Controlador_Movimento.Controlador_Itens.Nova_Linha()
         Filtrar_Lista_Exibicao(_Texto_Filtro)
     End Sub
 

@@ -362,6 +362,10 @@ Public MustInherit Class Classe_Movimento_Item
         Dim Linhas = _Controlador_Movimento.Contexto_Linha.Set(Of View_Movimento_Prod_Serv)().
                         Where(Function(P) P.Ordem_Movimento = Ordem_Movimento).
                         OrderBy(Function(P) P.Numero_Linha).ToList
+        ' The items come with their lots and serial numbers (NView_Movimento_Prod_Serv_Lote/_Serie), which the expedition checks.
+        Dim Ordens = Linhas.Select(Function(P) P.Ordem).ToList
+        _Controlador_Movimento.Contexto_Linha.Set(Of View_Movimento_Prod_Serv_Lote)().Where(Function(L) Ordens.Contains(L.Ordem_Movimento_Prod_Serv)).Load()
+        _Controlador_Movimento.Contexto_Linha.Set(Of View_Movimento_Prod_Serv_Serie)().Where(Function(S) Ordens.Contains(S.Ordem_Movimento_Prod_Serv)).Load()
         _Lista.Clear()
         For Each Linha_Item In Linhas
             Dim Item = Instanciar_Linha()
