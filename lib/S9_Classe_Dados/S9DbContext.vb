@@ -142,7 +142,7 @@ Partial Public Class S9DbContext
         "CREATE VIEW View_Prod_Serv_Promocional AS SELECT R.Ordem, F.Nome AS Nome_Filial, T.Nome AS Nome_Tabela, R.Ordem_Prod_Serv, R.Ordem_Filial, R.Ordem_Tabela_Preco, " &
             "R.Data_Inicial, R.Data_Final, R.Preco FROM Prod_Serv_Promocao R LEFT JOIN Filiais F ON F.Ordem = R.Ordem_Filial LEFT JOIN Tabelas_Preco T ON T.Ordem = R.Ordem_Tabela_Preco",
         "CREATE VIEW View_Prod_Serv_Lotes AS SELECT L.Ordem, L.Data_Fabricacao, L.Data_Validade, L.Lote, ISNULL(M.Ordem_Filial, 0) AS Ordem_Filial, L.Ordem_Prod_Serv, " &
-            "ISNULL(SUM(CASE WHEN I.Estoque_Efetivado = 0 OR I.Linha_Excluida = 1 THEN 0 WHEN M.Entrada_Saida = 'E' THEN X.Quantidade_Itens ELSE -X.Quantidade_Itens END), 0) AS Quantidade " &
+            "ISNULL(SUM(CASE WHEN I.Linha_Excluida = 1 THEN 0 WHEN M.Entrada_Saida = 'E' THEN X.Estoque_Efetivado ELSE -X.Estoque_Efetivado END), 0) AS Quantidade " &
             "FROM Prod_Serv_Lote L LEFT JOIN View_Movimento_Prod_Serv_Lote X ON X.Ordem_Prod_Serv_Lote = L.Ordem " &
             "LEFT JOIN View_Movimento_Prod_Serv I ON I.Ordem = X.Ordem_Movimento_Prod_Serv LEFT JOIN Movimento M ON M.Ordem = I.Ordem_Movimento " &
             "GROUP BY L.Ordem, L.Data_Fabricacao, L.Data_Validade, L.Lote, M.Ordem_Filial, L.Ordem_Prod_Serv",

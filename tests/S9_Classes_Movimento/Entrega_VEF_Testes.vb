@@ -98,4 +98,47 @@ Public Class Entrega_VEF_Testes
         Assert.Contains("há 6 e foram lançados 7", Classe_Movimento_Item.Mensagem_Sem_Estoque({Venda}, Function(Produto) Estoque))
     End Sub
 
+    ''' <summary>
+    ''' A future-delivery sale of lot product 5 with L-01 x 5: the delivery of 2 with L-01 (its operation of kind EVF) takes them
+    ''' from the lot (its lot counts its 2) though its item counts nothing (the sale's item counts what was delivered), and the
+    ''' sale, written again with 2 delivered, does not count its L-01 x 5 again: the lot follows the product.
+    ''' </summary>
+    <Fact>
+    Public Sub Lote_Entregue_Sai_Do_Estoque_Com_A_Entrega_E_O_Da_Venda_Nao_Conta()
+        Dim Venda As New Movimento With {.Ordem = 5, .Ordem_Cli_For = 4, .Entrada_Saida = "S"}
+        Dim Item_Venda As New View_Movimento_Prod_Serv With {.Ordem = 11, .Ordem_Movimento = 5, .Ordem_Prod_Serv = 5, .Codigo = "2001", .Tipo = "L", .Quantidade = 5D}
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {
+            {"Configuracoes_Filtros", {New Configuracoes_Filtros With {.Tela = "ENTREGA_FUTURA", .Campo = "OPERACAO_PADRAO_SAIDA", .Valor = "7"}}},
+            {"Operacoes", {New Operacoes With {.Ordem = 7, .Entrada_Saida = "S", .Tipo = "EVF"}}},
+            {"Movimento", {Venda}}, {"View_Movimento_Prod_Serv", {Item_Venda}}}
+        Dim Lote_Venda As New View_Movimento_Prod_Serv_Lote With {.Lote = "L-01", .Ordem_Prod_Serv_Lote = 9, .Quantidade_Itens = 5D}
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Entrega As New Classe_Movimento_Prod_Serv_VEF(True)
+                Dim Linha = Classe_Movimento_Prod_Serv_VEF.Nova_Linha(Venda, Item_Venda, "Cliente", "")
+                Entrega.Lista.Add(Linha)
+                Linha.Nova_Entrega = 2D
+                Linha.Lista_Utilizados_Lotes.Add(New View_Movimento_Prod_Serv_Lote With {.Lote = "L-01", .Ordem_Prod_Serv_Lote = 9, .Quantidade_Itens = 2D})
+                Assert.True(Entrega.Gravar(9), Entrega.Mensagem_Erro)
+            End Sub, Linhas)
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Venda_Futura As New Classe_Movimento_Saida_Tela_Saida
+                Venda_Futura.Nova_Linha()
+                Venda_Futura.Controlador_Operacoes.Acha1_Movimento_Ordem(8)
+                Dim Item = Venda_Futura.Controlador_Itens.Instanciar_Linha()
+                Item.Linha_Banco_Dados.Ordem_Prod_Serv = 5
+                Item.Quantidade = 5D
+                Item.Linha_Banco_Dados.Estoque_Efetivado = 2D
+                Item.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Lote.Add(Lote_Venda)
+                Venda_Futura.Controlador_Itens.Lista_Adiciona_Linha(Item)
+                Venda_Futura.Gravar()
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Operacoes", {New Operacoes With {.Ordem = 8, .Entrada_Saida = "S", .Tipo = "8"}}}})
+
+        Assert.Equal(2D, Servidor.Atualizada("View_Movimento_Prod_Serv")("@0"))
+        Assert.Equal(0D, Servidor.Inserida("View_Movimento_Prod_Serv")("Estoque_Efetivado"))
+        Assert.Equal(2D, Servidor.Inserida("View_Movimento_Prod_Serv_Lote")("Estoque_Efetivado"))
+        Assert.Equal(0D, Lote_Venda.Estoque_Efetivado)
+    End Sub
+
 End Class

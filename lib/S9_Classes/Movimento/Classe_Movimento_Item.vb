@@ -467,10 +467,15 @@ Public MustInherit Class Classe_Movimento_Item
     ''' for a serial number; nothing once the item is deleted or its stock undone), so the lot and serial searches and reports
     ''' find them; those the written items have are read first. A serial number whose item starts or stops counting is marked
     ''' as the stock moves (Prod_Serv_Serie.Disponivel): an exit takes it, an entry (a return) makes it available again, and
-    ''' undoing either does the opposite. Itens: the item rows marked (all the movement's by default).
+    ''' undoing either does the opposite. A future-delivery sale's lots leave the stock with its deliveries (kind EVF): the
+    ''' lots each delivery writes count, the sale's do not (its items count what was delivered of them). Itens: the item
+    ''' rows marked (all the movement's by default).
     ''' </summary>
     Friend Sub Marcar_Lotes_Series(Contexto As S9DbContext, Optional Itens As IEnumerable(Of View_Movimento_Prod_Serv) = Nothing)
         Dim Entrada = Movimento_De_Entrada
+        Dim Tipo = If(Controlador_Movimento Is Nothing OrElse Controlador_Movimento.Linha Is Nothing, "", Controlador_Movimento.Linha.Tipo_Operacao)
+        Dim Entrega_VEF = Tipo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Saida.Entrega_VEF))
+        Dim Venda_VEF = Tipo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Saida.Entrega_Futura))
         Itens = If(Itens, _Lista.Select(Function(I) I.Linha_Banco_Dados)).ToList()
         Dim Gravados = Itens.Select(Function(I) I.Ordem).Where(Function(Ordem) Ordem <> 0).ToList()
         If Gravados.Count > 0 Then
@@ -479,8 +484,9 @@ Public MustInherit Class Classe_Movimento_Item
         End If
         For Each Item In Itens
             Dim Conta = Not Item.Linha_Excluida AndAlso Item.Estoque_Efetivado <> 0
+            Dim Conta_Lotes = If(Entrega_VEF, Not Item.Linha_Excluida, Conta AndAlso Not Venda_VEF)
             For Each Lote In Item.NView_Movimento_Prod_Serv_Lote
-                Lote.Estoque_Efetivado = If(Conta, Lote.Quantidade_Itens, 0D)
+                Lote.Estoque_Efetivado = If(Conta_Lotes, Lote.Quantidade_Itens, 0D)
             Next
             For Each Serie In Item.NView_Movimento_Prod_Serv_Serie
                 Dim Gravada = Contexto.Entry(Serie)
