@@ -7,8 +7,9 @@ Public Class Expedicao_Testes
 
     ''' <summary>
     ''' Sale 101: 1001 x 2 and lot product 2001 x 3 with lot L-01 x 3, its operation asking for lots at the expedition. Read by
-    ''' product, 2001 is checked by the sale's lots; read again in the reader mode, L-99 is refused for 2001 and the next code,
-    ''' 1001, is read on a blank line, renaming no item; L-01 is accepted and the sale, all checked, is released.
+    ''' product, 2001 is checked by the sale's lots; read again in the reader mode, L-99 is refused for 2001, L-01 typed again
+    ''' on it is read; L-99 refused again, the next code, 1001, typed over the 2001 line is read on a new line, renaming no
+    ''' item; L-01 is accepted and the sale, all checked, is released.
     ''' </summary>
     <Fact>
     Public Sub Venda_Com_Lote_E_Conferida_Pelos_Lotes_Da_Venda()
@@ -27,9 +28,11 @@ Public Class Expedicao_Testes
                 Ler("2001", 3D, "")
                 Expedicao.Controlador_Movimento.Carregar_Movimento_Completo(101).Wait()
                 Assert.Equal("Item Conferido Lotes", Assert.Throws(Of Campo_Incorreto)(Sub() Ler("2001", 1D, "L-99")).Nome_Campo)
-                Assert.DoesNotContain(Itens.Linha, Itens.Lista)
+                DirectCast(Itens.Linha, Movimento_Item_Saida).Lote = "L-01"
+                Expedicao.Confirmar_Item_Conferencia(Itens.Linha)
+                Assert.Equal("Item Conferido Lotes", Assert.Throws(Of Campo_Incorreto)(Sub() Ler("2001", 1D, "L-99")).Nome_Campo)
                 Ler("1001", 2D, "")
-                For Each Vez In {1, 2, 3}
+                For Each Vez In {1, 2}
                     Ler("2001", 1D, "L-01")
                 Next
                 Assert.Equal({"1001", "2001"}, Itens.Lista.Select(Function(I) I.Linha_Banco_Dados.Codigo))

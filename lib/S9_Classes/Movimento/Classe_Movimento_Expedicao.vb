@@ -23,6 +23,7 @@ Public Class Classe_Movimento_Expedicao
     Private ReadOnly _Series_Lidas As New Dictionary(Of Movimento_Item, List(Of String))
     Private _Lista_Exibicao As New ObservableCollection(Of Movimento_Item)
     Private _Texto_Filtro As String = ""
+    Private _Codigo_Localizado As String = ""
 
     Public Sub New()
         _Controlador_Movimento.Nova_Linha()
@@ -132,12 +133,20 @@ Public Class Classe_Movimento_Expedicao
     Public Sub Localiza_Produto_Lista_Conferencia(Codigo As String, Tipo_Contagem As Enumerador.Teclado_Leitor_Contagem)
         Dim Texto = If(Codigo, "").Trim()
         Dim Itens = Itens_Produtos()
+        ' The code boxes are bound to the current line: a code typed over the item found before (refused, or not yet read)
+        ' leaves that item its own code and is read on a new line.
+        Dim Atual = _Controlador_Movimento.Controlador_Itens.Linha
+        If Atual IsNot Nothing AndAlso Itens.Contains(Atual) Then
+            Atual.Linha_Banco_Dados.Codigo = _Codigo_Localizado
+            _Controlador_Movimento.Controlador_Itens.Nova_Linha()
+        End If
         ' An item not checked yet comes first when the sale holds the product more than once.
         Dim Item = Itens.Where(Function(I) String.Equals(I.Linha_Banco_Dados.Codigo_Completo, Texto, StringComparison.OrdinalIgnoreCase) OrElse
                                           String.Equals(I.Linha_Banco_Dados.Codigo, Texto, StringComparison.OrdinalIgnoreCase)).
                    OrderBy(Function(I) I.Linha_Banco_Dados.Conferido_Expedicao).FirstOrDefault()
         If Item Is Nothing Then Throw New Campo_Incorreto("Item Inexistente", "O produto " & Texto & " não pertence a esta saída.")
         _Controlador_Movimento.Controlador_Itens.Linha = Item
+        _Codigo_Localizado = Item.Linha_Banco_Dados.Codigo
     End Sub
 
     ''' <summary>
@@ -148,8 +157,6 @@ Public Class Classe_Movimento_Expedicao
     ''' follows.
     ''' </summary>
     Public Sub Confirmar_Item_Conferencia(Item As Movimento_Item)
-        ' Read or refused, the next code starts on a blank line: the code boxes are bound to the current line's code.
-        _Controlador_Movimento.Controlador_Itens.Nova_Linha()
         Dim Itens = Itens_Produtos()
         If Item Is Nothing OrElse Not Itens.Contains(Item) Then Throw New Campo_Incorreto("Item Inexistente", "Informe um produto desta saída.")
         Dim Dados = Item.Linha_Banco_Dados
@@ -194,6 +201,7 @@ Public Class Classe_Movimento_Expedicao
         _Qtde_Lida(Item) = Lida + Qtde
         If _Qtde_Lida(Item) >= Dados.Quantidade Then Dados.Conferido_Expedicao = True
         _Controlador_Movimento.Linha.Situacao_Expedicao = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Movimento.Situacao_Expedicao.Conferido))
+        _Controlador_Movimento.Controlador_Itens.Nova_Linha()
         Filtrar_Lista_Exibicao(_Texto_Filtro)
     End Sub
 
