@@ -148,7 +148,7 @@ Partial Public Class S9DbContext
             "GROUP BY L.Ordem, L.Data_Fabricacao, L.Data_Validade, L.Lote, M.Ordem_Filial, L.Ordem_Prod_Serv",
         "CREATE VIEW View_Prod_Serv_Series AS SELECT S.Ordem, S.Serie, ISNULL(S.Ordem_Prod_Serv, 0) AS Ordem_Prod_Serv, M.Ordem_Filial " &
             "FROM Prod_Serv_Serie S JOIN View_Movimento_Prod_Serv_Serie X ON X.Ordem_Prod_Serv_Serie = S.Ordem JOIN View_Movimento_Prod_Serv I ON I.Ordem = X.Ordem_Movimento_Prod_Serv " &
-            "JOIN Movimento M ON M.Ordem = I.Ordem_Movimento WHERE I.Estoque_Efetivado <> 0 AND I.Linha_Excluida = 0 " &
+            "JOIN Movimento M ON M.Ordem = I.Ordem_Movimento WHERE X.Estoque_Efetivado <> 0 AND I.Linha_Excluida = 0 " &
             "GROUP BY S.Ordem, S.Serie, S.Ordem_Prod_Serv, M.Ordem_Filial HAVING SUM(CASE WHEN M.Entrada_Saida = 'E' THEN 1 ELSE -1 END) > 0",
         "CREATE VIEW Prod_Serv_Grade AS SELECT G.Ordem, CAST(0 AS bit) AS Bloqueado_Movimento, G.Codigo, G.Ordem_Cor, G.Ordem_Prod_Serv, G.Ordem_Tamanho FROM View_Prod_Serv_Grade G",
         "CREATE VIEW Mensagens AS SELECT M.Ordem, M.Ordem_Funcionario, M.Texto_RTF FROM View_Mensagens M",

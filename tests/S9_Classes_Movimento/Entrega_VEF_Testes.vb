@@ -99,28 +99,36 @@ Public Class Entrega_VEF_Testes
     End Sub
 
     ''' <summary>
+    ''' The delivery screen's controller delivers Quantidade of the item of sale 5 (customer 4), with the lots or serial
+    ''' numbers Escolher picks on its line, through the exit operation of kind EVF of its settings; Series: the product's.
+    ''' </summary>
+    Private Shared Function Entregar(Item_Venda As View_Movimento_Prod_Serv, Quantidade As Decimal, Escolher As Action(Of View_Movimento_Prod_Serv_Detalhe_Estoque),
+                                     ParamArray Series As Prod_Serv_Serie()) As Sem_Servidor
+        Dim Venda As New Movimento With {.Ordem = 5, .Ordem_Cli_For = 4, .Entrada_Saida = "S"}
+        Return Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Entrega As New Classe_Movimento_Prod_Serv_VEF(True)
+                Dim Linha = Classe_Movimento_Prod_Serv_VEF.Nova_Linha(Venda, Item_Venda, "Cliente", "")
+                Entrega.Lista.Add(Linha)
+                Linha.Nova_Entrega = Quantidade
+                Escolher(Linha)
+                Assert.True(Entrega.Gravar(9), Entrega.Mensagem_Erro)
+            End Sub, New Dictionary(Of String, IEnumerable) From {
+                {"Configuracoes_Filtros", {New Configuracoes_Filtros With {.Tela = "ENTREGA_FUTURA", .Campo = "OPERACAO_PADRAO_SAIDA", .Valor = "7"}}},
+                {"Operacoes", {New Operacoes With {.Ordem = 7, .Entrada_Saida = "S", .Tipo = "EVF"}}},
+                {"Movimento", {Venda}}, {"View_Movimento_Prod_Serv", {Item_Venda}}, {"Prod_Serv_Serie", Series}})
+    End Function
+
+    ''' <summary>
     ''' A future-delivery sale of lot product 5 with L-01 x 5: the delivery of 2 with L-01 (its operation of kind EVF) takes them
     ''' from the lot (its lot counts its 2) though its item counts nothing (the sale's item counts what was delivered), and the
     ''' sale, written again with 2 delivered, does not count its L-01 x 5 again: the lot follows the product.
     ''' </summary>
     <Fact>
     Public Sub Lote_Entregue_Sai_Do_Estoque_Com_A_Entrega_E_O_Da_Venda_Nao_Conta()
-        Dim Venda As New Movimento With {.Ordem = 5, .Ordem_Cli_For = 4, .Entrada_Saida = "S"}
-        Dim Item_Venda As New View_Movimento_Prod_Serv With {.Ordem = 11, .Ordem_Movimento = 5, .Ordem_Prod_Serv = 5, .Codigo = "2001", .Tipo = "L", .Quantidade = 5D}
-        Dim Linhas As New Dictionary(Of String, IEnumerable) From {
-            {"Configuracoes_Filtros", {New Configuracoes_Filtros With {.Tela = "ENTREGA_FUTURA", .Campo = "OPERACAO_PADRAO_SAIDA", .Valor = "7"}}},
-            {"Operacoes", {New Operacoes With {.Ordem = 7, .Entrada_Saida = "S", .Tipo = "EVF"}}},
-            {"Movimento", {Venda}}, {"View_Movimento_Prod_Serv", {Item_Venda}}}
         Dim Lote_Venda As New View_Movimento_Prod_Serv_Lote With {.Lote = "L-01", .Ordem_Prod_Serv_Lote = 9, .Quantidade_Itens = 5D}
-        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
-            Sub()
-                Dim Entrega As New Classe_Movimento_Prod_Serv_VEF(True)
-                Dim Linha = Classe_Movimento_Prod_Serv_VEF.Nova_Linha(Venda, Item_Venda, "Cliente", "")
-                Entrega.Lista.Add(Linha)
-                Linha.Nova_Entrega = 2D
-                Linha.Lista_Utilizados_Lotes.Add(New View_Movimento_Prod_Serv_Lote With {.Lote = "L-01", .Ordem_Prod_Serv_Lote = 9, .Quantidade_Itens = 2D})
-                Assert.True(Entrega.Gravar(9), Entrega.Mensagem_Erro)
-            End Sub, Linhas)
+        Dim Servidor = Entregar(New View_Movimento_Prod_Serv With {.Ordem = 11, .Ordem_Movimento = 5, .Ordem_Prod_Serv = 5, .Codigo = "2001", .Tipo = "L", .Quantidade = 5D}, 2D,
+                                Sub(Linha) Linha.Lista_Utilizados_Lotes.Add(New View_Movimento_Prod_Serv_Lote With {.Lote = "L-01", .Ordem_Prod_Serv_Lote = 9, .Quantidade_Itens = 2D}))
         Consultas_Traduzidas_Testes.Servidor(
             Sub()
                 Dim Venda_Futura As New Classe_Movimento_Saida_Tela_Saida
@@ -139,6 +147,22 @@ Public Class Entrega_VEF_Testes
         Assert.Equal(0D, Servidor.Inserida("View_Movimento_Prod_Serv")("Estoque_Efetivado"))
         Assert.Equal(2D, Servidor.Inserida("View_Movimento_Prod_Serv_Lote")("Estoque_Efetivado"))
         Assert.Equal(0D, Lote_Venda.Estoque_Efetivado)
+    End Sub
+
+    ''' <summary>
+    ''' A future-delivery sale of serial product 3: the delivery of 1 with S1 (its operation of kind EVF) takes S1 from the
+    ''' stock (its serial counts one) and marks it taken, though its item counts nothing.
+    ''' </summary>
+    <Fact>
+    Public Sub Serie_Entregue_Sai_Do_Estoque_Com_A_Entrega()
+        Dim Servidor = Entregar(New View_Movimento_Prod_Serv With {.Ordem = 11, .Ordem_Movimento = 5, .Ordem_Prod_Serv = 6, .Codigo = "3001", .Tipo = "S", .Quantidade = 3D}, 1D,
+                                Sub(Linha) Linha.Lista_Utilizados_Series.Add(New View_Movimento_Prod_Serv_Serie With {.Serie = "S1", .Ordem_Prod_Serv_Serie = 21, .Ordem_Prod_Serv = 6}),
+                                New Prod_Serv_Serie With {.Ordem = 21, .Ordem_Prod_Serv = 6, .Serie = "S1", .Disponivel = True})
+
+        Assert.Equal(0D, Servidor.Inserida("View_Movimento_Prod_Serv")("Estoque_Efetivado"))
+        Assert.Equal(1D, Servidor.Inserida("View_Movimento_Prod_Serv_Serie")("Estoque_Efetivado"))
+        Assert.Contains(Servidor.Comandos, Function(C) C.StartsWith("UPDATE [dbo].[Prod_Serv_Serie]"))
+        Assert.Equal(False, Servidor.Atualizada("Prod_Serv_Serie")("@0"))
     End Sub
 
 End Class

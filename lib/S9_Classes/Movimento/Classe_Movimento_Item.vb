@@ -473,9 +473,9 @@ Public MustInherit Class Classe_Movimento_Item
     ''' for a serial number; nothing once the item is deleted or its stock undone), so the lot and serial searches and reports
     ''' find them; those the written items have are read first. A serial number whose item starts or stops counting is marked
     ''' as the stock moves (Prod_Serv_Serie.Disponivel): an exit takes it, an entry (a return) makes it available again, and
-    ''' undoing either does the opposite. A future-delivery sale's lots leave the stock with its deliveries (kind EVF): the
-    ''' lots each delivery writes count, the sale's do not (its items count what was delivered of them). Itens: the item
-    ''' rows marked (all the movement's by default).
+    ''' undoing either does the opposite. A future-delivery sale's lots and serial numbers leave the stock with its deliveries
+    ''' (kind EVF): those each delivery writes count and are taken, the sale's do not (its items count what was delivered of
+    ''' them). Itens: the item rows marked (all the movement's by default).
     ''' </summary>
     Friend Sub Marcar_Lotes_Series(Contexto As S9DbContext, Optional Itens As IEnumerable(Of View_Movimento_Prod_Serv) = Nothing)
         Dim Entrada = Movimento_De_Entrada
@@ -498,10 +498,10 @@ Public MustInherit Class Classe_Movimento_Item
                 Dim Gravada = Contexto.Entry(Serie)
                 Dim Contava = Gravada.State <> Entity.EntityState.Detached AndAlso Gravada.State <> Entity.EntityState.Added AndAlso
                               CDec(Gravada.OriginalValues("Estoque_Efetivado")) <> 0
-                Serie.Estoque_Efetivado = If(Conta, 1D, 0D)
-                If Conta = Contava OrElse Serie.Ordem_Prod_Serv_Serie = 0 Then Continue For
+                Serie.Estoque_Efetivado = If(Conta_Lotes, 1D, 0D)
+                If Conta_Lotes = Contava OrElse Serie.Ordem_Prod_Serv_Serie = 0 Then Continue For
                 Dim Registrada = Contexto.Set(Of Prod_Serv_Serie)().Find(Serie.Ordem_Prod_Serv_Serie)
-                If Registrada IsNot Nothing Then Registrada.Disponivel = (Conta = Entrada)
+                If Registrada IsNot Nothing Then Registrada.Disponivel = (Conta_Lotes = Entrada)
             Next
         Next
     End Sub

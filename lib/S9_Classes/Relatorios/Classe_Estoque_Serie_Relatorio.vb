@@ -5,7 +5,7 @@ Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' Report of the stock of the serial products: the serial numbers in stock (the items of them whose stock was
+''' Report of the stock of the serial products: the serial numbers in stock (their rows whose stock was
 ''' effected: entries less exits, one unit each) of the product and branch chosen (all when none), under their
 ''' product. Efetuar_Validacoes checks the filters; Emitir reads and prints them.
 ''' </summary>
@@ -50,7 +50,7 @@ Public Class Classe_Estoque_Serie_Relatorio
             Dim Movimentos = (From S In Contexto.Set(Of View_Movimento_Prod_Serv_Serie)().AsNoTracking()
                               Join I In Contexto.Set(Of View_Movimento_Prod_Serv)() On S.Ordem_Movimento_Prod_Serv Equals I.Ordem
                               Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
-                              Where I.Estoque_Efetivado <> 0 AndAlso Not I.Linha_Excluida AndAlso (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso
+                              Where S.Estoque_Efetivado <> 0 AndAlso Not I.Linha_Excluida AndAlso (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso
                                     (Produto = 0 OrElse S.Ordem_Prod_Serv = Produto)
                               Select S.Ordem_Prod_Serv_Serie, S.Ordem_Prod_Serv, S.Serie, Entra = (M.Entrada_Saida = Entrada)).ToList()
             Dim Em_Estoque_Agora = New HashSet(Of Integer)(Em_Estoque(Movimentos.Select(Function(M) Tuple.Create(M.Ordem_Prod_Serv_Serie, M.Entra))))
