@@ -189,6 +189,8 @@ Partial Public Class DockedScreen2
                         ' The product is still shown on the line even though the code needs a
                         ' grade or edition to be complete. The error mark stays on the field
                         ' until a full code is found.
+                        ' Typed over an item of the sale, the code goes on a new line: the item keeps its own.
+                        Controlador.Libera_Item_Localizado(_Campo_Codigo.Text)
                         Controlador.Controlador_Movimento.Controlador_Itens.Linha.Linha_Banco_Dados.Codigo_Completo = ex.Codigo_Prod_Serv
                         Controlador.Controlador_Movimento.Controlador_Itens.Linha.Linha_Banco_Dados.Nome = ex.Nome_Prod_Serv
                         _Campo_Codigo.Mensagem_Erro = ex.Message
@@ -202,6 +204,8 @@ Partial Public Class DockedScreen2
                                                      _Nao_Validar_Busca_ProdServ = False
                                                  End Sub)
                         End If
+                        ' Typed over an item of the sale, the code goes on a new line: the item keeps its own.
+                        Controlador.Libera_Item_Localizado(_Campo_Codigo.Text)
                         Controlador.Controlador_Movimento.Controlador_Itens.Linha.Linha_Banco_Dados.Codigo_Completo = ex.Codigo_Prod_Serv
                         Controlador.Controlador_Movimento.Controlador_Itens.Linha.Linha_Banco_Dados.Nome = ex.Nome_Prod_Serv
                         _Campo_Codigo.Mensagem_Erro = ex.Message

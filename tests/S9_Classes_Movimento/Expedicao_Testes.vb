@@ -49,4 +49,48 @@ Public Class Expedicao_Testes
         Assert.Contains(CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Movimento.Situacao_Expedicao.Liberado)), Servidor.Valores(Liberada).Values)
     End Sub
 
+    ''' <summary>
+    ''' Sale 101: 1001 x 2, lot product 2001 x 3 and serial product 3001 x 2 (S-1, S-2). By product, 2001 is read; in the
+    ''' reader mode S-9 is refused for 3001. Each time the grade code 5000 is typed over the current line (the box gives it
+    ''' to the line), is refused as incomplete and shown on a new line: 2001 and 3001 keep their code, complete code and name,
+    ''' in the list the checklist prints, and 1001 read next is read.
+    ''' </summary>
+    <Fact>
+    Public Sub Codigo_De_Grade_Nao_Muda_O_Item_Da_Venda()
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Expedicao As New Classe_Movimento_Expedicao With {.Validar_Series_Informadas = True}
+                Dim Itens = Expedicao.Controlador_Movimento.Controlador_Itens
+                Expedicao.Controlador_Movimento.Carregar_Movimento_Completo(101).Wait()
+                For Each Codigo In {"2001", "3001"}
+                    Itens.Linha.Linha_Banco_Dados.Codigo = Codigo
+                    Expedicao.Localiza_Produto_Lista_Conferencia(Codigo, S9_Ambiente.Enumerador.Teclado_Leitor_Contagem.Produto_Serv_Serie)
+                    If Codigo = "3001" Then
+                        DirectCast(Itens.Linha, Movimento_Item_Saida).Serie = "S-9"
+                        Assert.Throws(Of Campo_Incorreto)(Sub() Expedicao.Confirmar_Item_Conferencia(Itens.Linha))
+                    End If
+                    Itens.Linha.Linha_Banco_Dados.Codigo = "5000"
+                    Dim Grade = Assert.Throws(Of S9_Excecao.Excecoes.Movimento.Codigo_Incompleto_Grade)(Sub() S9_Utilitarios_Dados.Funcoes_Util_Dados.Encontra_Produto("5000"))
+                    Expedicao.Libera_Item_Localizado("5000")
+                    Itens.Linha.Linha_Banco_Dados.Codigo_Completo = Grade.Codigo_Prod_Serv
+                    Itens.Linha.Linha_Banco_Dados.Nome = Grade.Nome_Prod_Serv
+                    Assert.Equal("5000", Itens.Linha.Linha_Banco_Dados.Codigo)
+                Next
+                Itens.Linha.Linha_Banco_Dados.Codigo = "1001"
+                Expedicao.Localiza_Produto_Lista_Conferencia("1001", S9_Ambiente.Enumerador.Teclado_Leitor_Contagem.Produto_Serv_Serie)
+                Assert.Equal("1001", Itens.Linha.Linha_Banco_Dados.Codigo)
+                Assert.Equal({"1001 1001 Camisa", "2001 2001 Arroz", "3001 3001 Fogao"},
+                             Itens.Lista_Produtos_Sem_Excluidos.Select(Function(I) I.Linha_Banco_Dados.Codigo & " " & I.Linha_Banco_Dados.Codigo_Completo & " " & I.Linha_Banco_Dados.Nome))
+            End Sub, New Dictionary(Of String, IEnumerable) From {
+                {"Movimento", {New Movimento With {.Ordem = 1, .Sequencia = 101, .Ordem_Filial = 3, .Entrada_Saida = "S"}}},
+                {"View_Movimento_Pesquisa", {New View_Movimento_Pesquisa With {.Ordem = 1, .Ordem_Movimento = 1, .Ordem_Operacao = 4}}},
+                {"Operacoes", {New Operacoes With {.Ordem = 4, .Entrada_Saida = "S", .Series_Tela_Expedicao = True}}},
+                {"Prod_Serv", {New Prod_Serv With {.Ordem = 50, .Codigo = "5000", .Tipo = "G", .Nome = "Camiseta grade"}}},
+                {"View_Movimento_Prod_Serv", {New View_Movimento_Prod_Serv With {.Ordem = 11, .Ordem_Movimento = 1, .Numero_Linha = 1, .Codigo = "1001", .Codigo_Completo = "1001", .Nome = "Camisa", .Tipo = "N", .Quantidade = 2D},
+                                              New View_Movimento_Prod_Serv With {.Ordem = 12, .Ordem_Movimento = 1, .Numero_Linha = 2, .Codigo = "2001", .Codigo_Completo = "2001", .Nome = "Arroz", .Tipo = "L", .Quantidade = 3D},
+                                              New View_Movimento_Prod_Serv With {.Ordem = 13, .Ordem_Movimento = 1, .Numero_Linha = 3, .Codigo = "3001", .Codigo_Completo = "3001", .Nome = "Fogao", .Tipo = "S", .Quantidade = 2D}}},
+                {"View_Movimento_Prod_Serv_Serie", {New View_Movimento_Prod_Serv_Serie With {.Ordem = 31, .Ordem_Movimento = 1, .Ordem_Movimento_Prod_Serv = 13, .Serie = "S-1"},
+                                                    New View_Movimento_Prod_Serv_Serie With {.Ordem = 32, .Ordem_Movimento = 1, .Ordem_Movimento_Prod_Serv = 13, .Serie = "S-2"}}}})
+    End Sub
+
 End Class

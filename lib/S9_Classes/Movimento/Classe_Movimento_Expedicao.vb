@@ -133,13 +133,7 @@ Public Class Classe_Movimento_Expedicao
     Public Sub Localiza_Produto_Lista_Conferencia(Codigo As String, Tipo_Contagem As Enumerador.Teclado_Leitor_Contagem)
         Dim Texto = If(Codigo, "").Trim()
         Dim Itens = Itens_Produtos()
-        ' The code boxes are bound to the current line: a code typed over the item found before (refused, or not yet read)
-        ' leaves that item its own code and is read on a new line.
-        Dim Atual = _Controlador_Movimento.Controlador_Itens.Linha
-        If Atual IsNot Nothing AndAlso Itens.Contains(Atual) Then
-            Atual.Linha_Banco_Dados.Codigo = _Codigo_Localizado
-            _Controlador_Movimento.Controlador_Itens.Nova_Linha()
-        End If
+        Libera_Item_Localizado()
         ' An item not checked yet comes first when the sale holds the product more than once.
         Dim Item = Itens.Where(Function(I) String.Equals(I.Linha_Banco_Dados.Codigo_Completo, Texto, StringComparison.OrdinalIgnoreCase) OrElse
                                           String.Equals(I.Linha_Banco_Dados.Codigo, Texto, StringComparison.OrdinalIgnoreCase)).
@@ -147,6 +141,19 @@ Public Class Classe_Movimento_Expedicao
         If Item Is Nothing Then Throw New Campo_Incorreto("Item Inexistente", "O produto " & Texto & " não pertence a esta saída.")
         _Controlador_Movimento.Controlador_Itens.Linha = Item
         _Codigo_Localizado = Item.Linha_Banco_Dados.Codigo
+    End Sub
+
+    ''' <summary>
+    ''' The code boxes are bound to the current line: a code typed over the item found before (refused, or not yet read)
+    ''' leaves that item its own code and goes on a new line (with Codigo, the code typed that is kept there).
+    ''' </summary>
+    Public Sub Libera_Item_Localizado(Optional Codigo As String = "")
+        Dim Atual = _Controlador_Movimento.Controlador_Itens.Linha
+        If Atual IsNot Nothing AndAlso Itens_Produtos().Contains(Atual) Then
+            Atual.Linha_Banco_Dados.Codigo = _Codigo_Localizado
+            _Controlador_Movimento.Controlador_Itens.Nova_Linha()
+            If Codigo <> "" Then _Controlador_Movimento.Controlador_Itens.Linha.Linha_Banco_Dados.Codigo = Codigo
+        End If
     End Sub
 
     ''' <summary>
