@@ -543,6 +543,50 @@ Public Class NFe_Testes
     End Sub
 
     ''' <summary>
+    ''' A sale under "Lançar desconto na diferença" of P1 2 x 28,00 at its promotion and P3 30,00 (ICMS 00 at 18 %), given 10 % over the
+    ''' products as the discount screen gives it (P1 left out of its base: 3,00) and then 8,00 over the whole sale: P1's ICMS base
+    ''' stays 56,00 and P3's is 27,00, then 22,00, and the NF-e and the CF-e give P3 the whole discount and P1 none.
+    ''' </summary>
+    <Fact>
+    Public Sub Desconto_Na_Diferenca_Cai_So_Nos_Itens_Fora_Da_Promocao()
+        Dim Classe As New View_Classe_Imposto_Operacao With {.Ordem_Classe_Imposto = 1, .Ordem_Operacao = 1, .Estados = "SP", .Ordem_CFOP_Prod_NF = 11,
+            .ICMS_CST_CSOSN = "00", .ICMS_Calcula_Norm = 1D, .ICMS_Percentual_Norm = 18D, .PIS_COFINS_CST = "01"}
+        Dim Linhas = Cadastros_Venda()
+        Linhas("View_Classe_Imposto_Operacao") = {Classe}
+        Dim N As XNamespace = Namespace_NFe
+        Dim Resultados As New List(Of String)
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Venda = Venda_A_C1()
+                Venda.Configuracoes_Movimento.DESCONTO_PRECOS_PROMOCIONAIS = S9_Ambiente.Enumerador.Movimento.Desconto_Precos_Promocionais.Lancar_Desconto_Na_Diferenca
+                Venda.Controlador_Itens.Inicializa_Padroes_Linha(1)
+                For Each Codigo In {"P1", "P3"}
+                    ' P1 (1) of 40,00 on table 1 runs a 28,00 promotion in the branch; P3 (3) costs 30,00.
+                    Linhas("Prod_Serv") = {New Prod_Serv With {.Ordem = If(Codigo = "P1", 1, 3), .Codigo = Codigo, .Ordem_Classe_Imposto_Saida = 1}}
+                    Linhas("Prod_Serv_Precos") = {New Prod_Serv_Precos With {.Ordem_Prod_Serv = If(Codigo = "P1", 1, 3), .Ordem_Tabela_Preco = 1, .Preco = If(Codigo = "P1", 40D, 30D)}}
+                    Linhas("Prod_Serv_Promocao") = If(Codigo = "P1", {New Prod_Serv_Promocao With {.Ordem_Prod_Serv = 1, .Ordem_Tabela_Preco = 1, .Ordem_Filial = 3, .Preco = 28D}}, {})
+                    Venda.Controlador_Itens.Nova_Linha()
+                    Assert.True(Venda.Controlador_Itens.Linha.Acha_Produto(Codigo))
+                    Venda.Controlador_Itens.Linha.Quantidade = If(Codigo = "P1", 2D, 1D)
+                    Venda.Adiciona_Prod_Serv(True)
+                Next
+                For Each Novo In {New Classe_Novos_Descontos_Acrescimos_Movimento(False) With {.Preco_Total_Prod_Original = 30D, .Preco_Total_Prod_Desconsiderado = 56D, .Preco_Total_Geral_Desconsiderado = 56D, .Novo_Desc_Acr_Valor_Prod = 3D},
+                                  New Classe_Novos_Descontos_Acrescimos_Movimento(False) With {.Preco_Total_Geral_Original = 30D, .Preco_Total_Prod_Desconsiderado = 56D, .Preco_Total_Geral_Desconsiderado = 56D, .Novo_Desc_Acr_Valor_Geral = 8D}}
+                    Venda.Descontos_Sobre_Itens.Rateia_Descontos_Acrescimos_Valor_Com_Novo_Documento(Novo)
+                    Venda.Aplica_Desconto()
+                    Dim Itens = Venda.Controlador_Itens.Lista.Select(Function(I) I.Linha_Banco_Dados).ToList()
+                    Dim Dados_Item = Function(I As View_Movimento_Prod_Serv) New Dados_Fiscais_Item With {.NCM = "96081000", .Classe_Imposto = Classe}
+                    Dim Nota = Montar_XML_NFe(New View_Movimento_Resumo_NFe With {.Modelo = "55", .Serie = "1", .Numero = 40, .Tipo_Movimento = "S", .Data_Emissao = New Date(2026, 12, 1)},
+                        "SP", "12345678000195", "Loja", "", Nothing, Itens, "Venda", "5102", NFe_Tipo_Emissao.Normal, 1, False, Dados_Item, Dados:=New Dados_Nota With {.Movimento = Venda.Linha})
+                    Dim CFe = XDocument.Parse(Classe_Movimento_SAT.Montar_XML_CFe(Venda.Linha, Itens, Dados_Item, "", "", "1", "", "", {New KeyValuePair(Of String, Decimal)("01", 78D)}))
+                    Resultados.Add(String.Join(" ", Itens.Select(Function(I) I.ICMS_Normal_Base.ToString("0.00", Globalization.CultureInfo.InvariantCulture)).
+                        Concat(Nota.Descendants(N + "prod").Select(Function(P) If(P.Element(N + "vDesc")?.Value, "-"))).Concat(CFe.Descendants("prod").Select(Function(P) If(P.Element("vDesc")?.Value, "-")))))
+                Next
+            End Sub, Linhas)
+        Assert.Equal({"56.00 27.00 - 3.00 - 3.00", "56.00 22.00 - 8.00 - 8.00"}, Resultados)
+    End Sub
+
+    ''' <summary>
     ''' A sale to C2 (RJ, where P1's class has no operation: 001's own CFOP 5101), then on the same controller a new sale
     ''' with no customer: its P1 takes the class of the branch's state (SP: 5102, ICMS 00 at 18 %), not C2's.
     ''' </summary>

@@ -85,14 +85,21 @@ Public Class Classe_Movimento_Descontos_Sobre_Itens
     ''' <summary>
     ''' Each item's discount in a fiscal document of the movement: its own (Desconto_Valor) and its share of the
     ''' movement's discount on the total, that of products over the products, of services over the services and the
-    ''' general one over all the items, in proportion to their totals (Ratear).
+    ''' general one over all the items, in proportion to their totals (Ratear). Under the movement's "Lançar desconto na
+    ''' diferença" (Limite_Desconto_Preco_Promocional) the discount screen's base leaves the promotional prices out: the
+    ''' shares fall on the other items (on all when every one is promotional).
     ''' </summary>
     Public Shared Function Descontos_Itens(Movimento As Movimento, Itens As IList(Of View_Movimento_Prod_Serv)) As Dictionary(Of View_Movimento_Prod_Serv, Decimal)
         Dim Servico = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Tipos_Prod_Serv.Servico))
         Dim Descontos = Itens.ToDictionary(Function(I) I, Function(I) I.Desconto_Valor)
-        For Each Parte In {Tuple.Create(Itens.Where(Function(I) I.Tipo <> Servico).ToList(), Movimento.Desconto_Total_Prod),
-                           Tuple.Create(Itens.Where(Function(I) I.Tipo = Servico).ToList(), Movimento.Desconto_Total_Serv),
-                           Tuple.Create(Itens.ToList(), Movimento.Desconto_Total_Geral)}
+        Dim Detalhe = TryCast(Movimento.Detalhe_Descontos_Sobre_Itens, Classe_Movimento_Descontos_Sobre_Itens)
+        Dim Na_Diferenca = Itens.Any(Function(I) I.Utilizou_Preco_Promocional) AndAlso Detalhe IsNot Nothing AndAlso
+                           Detalhe._Movimento.Limite_Desconto_Preco_Promocional = S9_Ambiente.Enumerador.Movimento.Desconto_Precos_Promocionais.Lancar_Desconto_Na_Diferenca
+        Dim Base = Function(Lista As IEnumerable(Of View_Movimento_Prod_Serv)) If(Na_Diferenca AndAlso Lista.Any(Function(I) Not I.Utilizou_Preco_Promocional),
+                                                                                Lista.Where(Function(I) Not I.Utilizou_Preco_Promocional), Lista).ToList()
+        For Each Parte In {Tuple.Create(Base(Itens.Where(Function(I) I.Tipo <> Servico)), Movimento.Desconto_Total_Prod),
+                           Tuple.Create(Base(Itens.Where(Function(I) I.Tipo = Servico)), Movimento.Desconto_Total_Serv),
+                           Tuple.Create(Base(Itens), Movimento.Desconto_Total_Geral)}
             Dim Partes = Ratear(Parte.Item1.Select(Function(I) I.Preco_Total_Com_Desconto).ToList(), Parte.Item2)
             For i = 0 To Partes.Count - 1
                 Descontos(Parte.Item1(i)) += Partes(i)
