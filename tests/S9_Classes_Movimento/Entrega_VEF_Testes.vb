@@ -101,9 +101,10 @@ Public Class Entrega_VEF_Testes
     ''' <summary>
     ''' The delivery screen's controller delivers Quantidade of the item of sale 5 (customer 4), with the lots or serial
     ''' numbers Escolher picks on its line, through the exit operation of kind EVF of its settings; Series: the product's.
+    ''' Depois: what is done next on the same server with the controller.
     ''' </summary>
     Private Shared Function Entregar(Item_Venda As View_Movimento_Prod_Serv, Quantidade As Decimal, Escolher As Action(Of View_Movimento_Prod_Serv_Detalhe_Estoque),
-                                     ParamArray Series As Prod_Serv_Serie()) As Sem_Servidor
+                                     Series As Prod_Serv_Serie(), Optional Depois As Action(Of Classe_Movimento_Prod_Serv_VEF) = Nothing) As Sem_Servidor
         Dim Venda As New Movimento With {.Ordem = 5, .Ordem_Cli_For = 4, .Entrada_Saida = "S"}
         Return Consultas_Traduzidas_Testes.Servidor(
             Sub()
@@ -113,6 +114,7 @@ Public Class Entrega_VEF_Testes
                 Linha.Nova_Entrega = Quantidade
                 Escolher(Linha)
                 Assert.True(Entrega.Gravar(9), Entrega.Mensagem_Erro)
+                Depois?.Invoke(Entrega)
             End Sub, New Dictionary(Of String, IEnumerable) From {
                 {"Configuracoes_Filtros", {New Configuracoes_Filtros With {.Tela = "ENTREGA_FUTURA", .Campo = "OPERACAO_PADRAO_SAIDA", .Valor = "7"}}},
                 {"Operacoes", {New Operacoes With {.Ordem = 7, .Entrada_Saida = "S", .Tipo = "EVF"}}},
@@ -128,7 +130,7 @@ Public Class Entrega_VEF_Testes
     Public Sub Lote_Entregue_Sai_Do_Estoque_Com_A_Entrega_E_O_Da_Venda_Nao_Conta()
         Dim Lote_Venda As New View_Movimento_Prod_Serv_Lote With {.Lote = "L-01", .Ordem_Prod_Serv_Lote = 9, .Quantidade_Itens = 5D}
         Dim Servidor = Entregar(New View_Movimento_Prod_Serv With {.Ordem = 11, .Ordem_Movimento = 5, .Ordem_Prod_Serv = 5, .Codigo = "2001", .Tipo = "L", .Quantidade = 5D}, 2D,
-                                Sub(Linha) Linha.Lista_Utilizados_Lotes.Add(New View_Movimento_Prod_Serv_Lote With {.Lote = "L-01", .Ordem_Prod_Serv_Lote = 9, .Quantidade_Itens = 2D}))
+                                Sub(Linha) Linha.Lista_Utilizados_Lotes.Add(New View_Movimento_Prod_Serv_Lote With {.Lote = "L-01", .Ordem_Prod_Serv_Lote = 9, .Quantidade_Itens = 2D}), {})
         Consultas_Traduzidas_Testes.Servidor(
             Sub()
                 Dim Venda_Futura As New Classe_Movimento_Saida_Tela_Saida
@@ -157,12 +159,35 @@ Public Class Entrega_VEF_Testes
     Public Sub Serie_Entregue_Sai_Do_Estoque_Com_A_Entrega()
         Dim Servidor = Entregar(New View_Movimento_Prod_Serv With {.Ordem = 11, .Ordem_Movimento = 5, .Ordem_Prod_Serv = 6, .Codigo = "3001", .Tipo = "S", .Quantidade = 3D}, 1D,
                                 Sub(Linha) Linha.Lista_Utilizados_Series.Add(New View_Movimento_Prod_Serv_Serie With {.Serie = "S1", .Ordem_Prod_Serv_Serie = 21, .Ordem_Prod_Serv = 6}),
-                                New Prod_Serv_Serie With {.Ordem = 21, .Ordem_Prod_Serv = 6, .Serie = "S1", .Disponivel = True})
+                                {New Prod_Serv_Serie With {.Ordem = 21, .Ordem_Prod_Serv = 6, .Serie = "S1", .Disponivel = True}})
 
         Assert.Equal(0D, Servidor.Inserida("View_Movimento_Prod_Serv")("Estoque_Efetivado"))
         Assert.Equal(1D, Servidor.Inserida("View_Movimento_Prod_Serv_Serie")("Estoque_Efetivado"))
         Assert.Contains(Servidor.Comandos, Function(C) C.StartsWith("UPDATE [dbo].[Prod_Serv_Serie]"))
         Assert.Equal(False, Servidor.Atualizada("Prod_Serv_Serie")("@0"))
+    End Sub
+
+    ''' <summary>
+    ''' A future-delivery sale of serial product 3001 x 3 with S3 delivered: a second delivery, S4 and S5, deleted (its kind EVF)
+    ''' gives the sale's item back its 2: 1 delivered and 2 to deliver again (the delivery screen offers them), the sale open.
+    ''' </summary>
+    <Fact>
+    Public Sub Entrega_Apagada_Devolve_A_Venda_O_Que_Entregou()
+        Dim Item_Venda = New View_Movimento_Prod_Serv With {.Ordem = 11, .Ordem_Movimento = 5, .Ordem_Prod_Serv = 6, .Codigo = "3001", .Tipo = "S", .Quantidade = 3D, .Estoque_Efetivado = 1D, .Saldo = 2D}
+        Dim Servidor = Entregar(Item_Venda, 2D, Sub(Linha)
+                                                     Linha.Lista_Utilizados_Series.Add(New View_Movimento_Prod_Serv_Serie With {.Serie = "S4", .Ordem_Prod_Serv_Serie = 24, .Ordem_Prod_Serv = 6})
+                                                     Linha.Lista_Utilizados_Series.Add(New View_Movimento_Prod_Serv_Serie With {.Serie = "S5", .Ordem_Prod_Serv_Serie = 25, .Ordem_Prod_Serv = 6})
+                                                 End Sub, {},
+                                Sub(Entrega)
+                                    ' The server holds the sale's item as the delivery wrote it.
+                                    Item_Venda.Estoque_Efetivado = 3D : Item_Venda.Saldo = 0D
+                                    Entrega.Controlador_Movimento_Entrega_VEF.Apagar_Linha()
+                                End Sub)
+
+        Dim Item = Servidor.Valores(Servidor.Comandos.FindLastIndex(Function(C) C.StartsWith("UPDATE [dbo].[View_Movimento_Prod_Serv]")))
+        Assert.Equal({1D, 2D}, {Item("@0"), Item("@1")})
+        Dim Venda = Servidor.Valores(Servidor.Comandos.FindLastIndex(Function(C) C.StartsWith("UPDATE [dbo].[Movimento]")))
+        Assert.Equal(Codigo(Situacao_VEF.Aberto), Venda("@0"))
     End Sub
 
 End Class

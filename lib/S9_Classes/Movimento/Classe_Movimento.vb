@@ -867,10 +867,12 @@ Public MustInherit Class Classe_Movimento
     ''' <summary>
     ''' Deletes the movement with what its save wrote for it, in one save: its items with their lots and serial numbers
     ''' (a serial number it moved is marked back, Controlador_Itens.Preparar_Gravacao) and its search row
-    ''' (View_Movimento_Pesquisa), which the movement searches list.
+    ''' (View_Movimento_Pesquisa), which the movement searches list; a delivery (kind EVF) gives its sale back what it had
+    ''' delivered (Classe_Movimento_Prod_Serv_VEF.Desfazer_Entrega).
     ''' </summary>
     Public Overrides Sub Apagar_Linha()
         If Linha IsNot Nothing AndAlso Not Linha_Nova Then
+            If Linha.Tipo_Operacao = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Operacao_Saida.Entrega_VEF)) Then Classe_Movimento_Prod_Serv_VEF.Desfazer_Entrega(Contexto_Linha, Linha, Controlador_Itens.Lista.Select(Function(I) I.Linha_Banco_Dados))
             For Each Item In Controlador_Itens.Lista.ToList()
                 Item.Linha_Banco_Dados.Linha_Excluida = True
             Next

@@ -194,6 +194,32 @@ Public Class Classe_Movimento_Prod_Serv_VEF
         Return CStr(Ex_Enumeradores.Ler_Codigo(Situacao))
     End Function
 
+    ''' <summary>
+    ''' Undoes on the sale a delivery names (Ordem_Movimento_Referenciado) what Gravar recorded there, the delivery being
+    ''' deleted: what each of its items written (Itens, read in Contexto) delivered goes back to the sale's items of its
+    ''' product, the last ones first (Distribuir gave to the first ones first), each up to what was delivered of it; their
+    ''' balance rises by as much and the sale's situation follows (Situacao_Final). Contexto, which the deletion saves, holds the changes.
+    ''' </summary>
+    Public Shared Sub Desfazer_Entrega(Contexto As S9DbContext, Entrega As Movimento, Itens As IEnumerable(Of View_Movimento_Prod_Serv))
+        Dim Ordem_Venda = If(Entrega.Ordem_Movimento_Referenciado, 0)
+        Dim Venda = Contexto.Set(Of Movimento)().Find(Ordem_Venda)
+        If Venda Is Nothing Then Exit Sub
+        Dim Itens_Venda = Contexto.Set(Of View_Movimento_Prod_Serv)().Where(Function(I) I.Ordem_Movimento = Ordem_Venda AndAlso Not I.Linha_Excluida).OrderBy(Function(I) I.Numero_Linha).ToList()
+        For Each Entregue In Itens
+            Dim Gravado = Contexto.Entry(Entregue)
+            If Gravado.State = Entity.EntityState.Detached OrElse Gravado.State = Entity.EntityState.Added Then Continue For
+            Dim Resta = CDec(Gravado.OriginalValues("Quantidade"))
+            For Each Item In Itens_Venda.Where(Function(I) If(I.Ordem_Prod_Serv, 0) = If(Entregue.Ordem_Prod_Serv, 0) AndAlso I.Ordem_Cor = Entregue.Ordem_Cor AndAlso
+                                                   I.Ordem_Tamanho = Entregue.Ordem_Tamanho AndAlso I.Ordem_Edicao = Entregue.Ordem_Edicao).Reverse()
+                Dim Parte = Math.Min(Resta, Item.Estoque_Efetivado)
+                Item.Estoque_Efetivado -= Parte
+                Item.Saldo += Parte
+                Resta -= Parte
+            Next
+        Next
+        Venda.Situacao_VEF = Situacao_Final(Itens_Venda)
+    End Sub
+
     ''' <summary>Shares a quantity among items, the first ones first, each up to what is still to deliver of it.</summary>
     Public Shared Function Distribuir(Quantidade As Decimal, Itens As IEnumerable(Of View_Movimento_Prod_Serv_Detalhe_Estoque)) As Dictionary(Of View_Movimento_Prod_Serv_Detalhe_Estoque, Decimal)
         Dim Partes As New Dictionary(Of View_Movimento_Prod_Serv_Detalhe_Estoque, Decimal)
