@@ -59,7 +59,7 @@ Public Class Campos_Ligados_Testes
         Ligados("UC_Financeiro_Manutencao_Receber_Configuracao_Cheque_Cartao", GetType(Classe_Financeiro_Contas_Configuracoes_v2), "",
                 "Cheques_Quantidade_Maxima_Cheques", "Cheques_Quantidade_Maxima_Dias", "Cheques_Tipo_Intervalo", "Cheques_Prazo_Padrao",
                 "Parcelamento_Permite_Alterar_Intervalo_Padrao")
-        Ligados("UC_Saidas_Configuracoes_ProdServ_Descontos", GetType(Classe_Configuracoes_Tela_Saida), "", "Considerar_Limite_Desconto")
+        Ligados("UC_Saidas_Configuracoes_ProdServ_Descontos", GetType(Classe_Configuracoes_Tela_Saida), "", "Considerar_Limite_Desconto", "Bloq_Desc_Prod_Promocional")
         Ligados("Tela_Configuracao_Layout_Email", GetType(Classe_Configuracoes_Email_Layout), "", "Texto_Cabecalho1", "Texto_Cabecalho2", "Texto_Rodape")
         Ligados("UC_Configuracao_Layout_Novo", GetType(Classe_Configuracoes_Email_Layout), "", "Nome", "Exibir_Edicao_Layout", "Configuracao_Padrao")
         Ligados("Tela_Agenda", GetType(Classe_Agenda), "", "UF")

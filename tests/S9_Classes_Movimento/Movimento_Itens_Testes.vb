@@ -73,6 +73,38 @@ Public Class Movimento_Itens_Testes
         Assert.Throws(Of Campo_Incorreto)(Sub() Controlador.Valida_Desconto_Lancado(Tipo_Item_Desconto_Acrescimo.Geral, 20, 10, Itens))
     End Sub
 
+    ''' <summary>
+    ''' P2 registered limiting its discount to 5 % and P3 free, typed on a sale: P2's item carries the limit the discount panel's
+    ''' cap reads (the lowest maximum of the sale's items), P3's none, and 10 % on P2 is refused; a purchase's item of P2 is free.
+    ''' </summary>
+    <Fact>
+    Public Sub Limite_De_Desconto_Do_Produto_Chega_Ao_Item_Digitado()
+        Dim Linhas As New Dictionary(Of String, IEnumerable)
+        Dim Digitar = Function(Movimento As Classe_Movimento, Produto As Prod_Serv) As Movimento_Item
+                          Linhas("Prod_Serv") = {Produto}
+                          Movimento.Controlador_Itens.Nova_Linha()
+                          Assert.True(Movimento.Controlador_Itens.Linha.Acha_Produto(Produto.Codigo))
+                          Movimento.Controlador_Itens.Linha.Quantidade = 1
+                          Movimento.Controlador_Itens.Linha.Preco_Unitario = 20D
+                          Movimento.Adiciona_Prod_Serv(True)
+                          Return Movimento.Controlador_Itens.Lista_Sem_Excluidos.Last()
+                      End Function
+        Dim Limitado As New Prod_Serv With {.Ordem = 5, .Codigo = "P2", .Nome = "P2", .Limita_Desconto = True, .Desconto_Maximo = 5D}
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Venda As New Classe_Movimento_Saida_Tela_Saida
+                Venda.Nova_Linha()
+                Dim P2 = Digitar(Venda, Limitado), P3 = Digitar(Venda, New Prod_Serv With {.Ordem = 6, .Codigo = "P3", .Nome = "P3"})
+                Assert.Equal({True, False}, {P2.Linha_Banco_Dados.Limita_Desconto, P3.Linha_Banco_Dados.Limita_Desconto})
+                Assert.Equal(5D, P2.Linha_Banco_Dados.Desconto_Maximo)
+                P2.Desconto_Percentual = 10
+                Assert.Equal({P2}, Venda.Controlador_Itens.Validar_Itens().Keys.ToArray())
+                Dim Compra As New Classe_Movimento_Entrada_Tela_Entrada
+                Compra.Nova_Linha()
+                Assert.False(Digitar(Compra, Limitado).Linha_Banco_Dados.Limita_Desconto)
+            End Sub, Linhas)
+    End Sub
+
     <Fact>
     Public Sub Excluir_Item_Novo_Tira_Da_Lista_E_Gravado_So_Marca()
         Dim Controlador As New Classe_Movimento_Item_Saida_Tela_Saida

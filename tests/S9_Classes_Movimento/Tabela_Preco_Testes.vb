@@ -100,6 +100,7 @@ Public Class Tabela_Preco_Testes
                 Venda.Configuracoes_Movimento.DESCONTO_PRECOS_PROMOCIONAIS = Enumerador.Movimento.Desconto_Precos_Promocionais.Nao_Permitir_Desconto
                 Dim Recusa = Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Incorreto)(Sub() Venda.Controlador_Itens.Valida_Desconto_Lancado(Tipo_Item_Desconto_Acrescimo.Geral, 1D, 5, Copias))
                 Assert.Equal("O item P1 está com preço promocional e não aceita desconto.", Recusa.Message)
+                Assert.Equal("Desconto Incorreto Geral", Recusa.Nome_Campo)
             End Sub)
     End Sub
 

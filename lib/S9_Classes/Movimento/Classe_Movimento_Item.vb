@@ -269,7 +269,7 @@ Public MustInherit Class Classe_Movimento_Item
     ''' </summary>
     Public Sub Valida_Desconto_Lancado(Tipo As Tipo_Item_Desconto_Acrescimo, Valor As Decimal, Percentual As Decimal, Itens As IEnumerable(Of Movimento_Item))
         If Percentual <= 0 Then Exit Sub
-        Dim Nome_Campo = "Desconto_Percentual_" & Tipo.ToString
+        Dim Nome_Campo = "Desconto Incorreto " & If(Tipo = Tipo_Item_Desconto_Acrescimo.Servico, "Serviço", Tipo.ToString)
         For Each Item In Itens
             If Tipo = Tipo_Item_Desconto_Acrescimo.Produto AndAlso E_Servico(Item) Then Continue For
             If Tipo = Tipo_Item_Desconto_Acrescimo.Servico AndAlso Not E_Servico(Item) Then Continue For

@@ -263,7 +263,7 @@ Public Class Movimento_Item
 
     ''' <summary>
     ''' Makes the product of the code (the product's or its complete grade code) the item's one,
-    ''' with its code, name, type (product or service) and origin and its price in the item's price table
+    ''' with its code, name, type (product or service) and origin (an exit's item its discount limit too) and its price in the item's price table
     ''' (as the grade typing finds it; an exit's item takes a running promotion's); False when none has it.
     ''' </summary>
     Public Function Acha_Produto(Codigo As String) As Boolean
@@ -276,6 +276,8 @@ Public Class Movimento_Item
             _Linha_Banco_Dados.Nome = .Nome
             _Linha_Banco_Dados.Tipo = .Tipo
             _Linha_Banco_Dados.Origem_Mercadoria = .Origem
+            _Linha_Banco_Dados.Limita_Desconto = .Limita_Desconto AndAlso TypeOf Me Is Movimento_Item_Saida
+            _Linha_Banco_Dados.Desconto_Maximo = .Desconto_Maximo
             If _Linha_Banco_Dados.Ordem_Tabela_Preco > 0 Then
                 Controlador_Prod_Serv.Buscar_Preco(.Ordem, _Linha_Banco_Dados.Ordem_Tabela_Preco, TypeOf Me Is Movimento_Item_Saida)
                 Preco_Unitario = Controlador_Prod_Serv.Controlador_Precos.Preco_Buscado
