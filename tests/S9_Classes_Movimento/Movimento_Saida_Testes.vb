@@ -64,6 +64,34 @@ Public Class Movimento_Saida_Testes
         Assert.Equal(2D, Assert.Single(Recebida.Controlador_Itens.Lista_Sem_Excluidos).Linha_Banco_Dados.Estoque_Efetivado)
     End Sub
 
+    ''' <summary>
+    ''' A service order's item with its lot and serial number imported twice into a sale: each copy has rows of its own
+    ''' with the same lot and serial number, new (no key, no item, no movement yet), and the order's item keeps its own rows.
+    ''' </summary>
+    <Fact>
+    Public Sub Item_Copiado_Tem_Lotes_E_Series_Proprios()
+        Dim Origem As New Movimento_Item_Saida With {.Quantidade = 2D, .Preco_Unitario = 10D}
+        Dim Lote As New View_Movimento_Prod_Serv_Lote With {.Ordem = 5, .Ordem_Movimento = 900, .Ordem_Movimento_Prod_Serv = 50, .Lote = "L-77", .Ordem_Prod_Serv_Lote = 7, .Quantidade_Itens = 2D}
+        Dim Serie As New View_Movimento_Prod_Serv_Serie With {.Ordem = 6, .Ordem_Movimento = 900, .Ordem_Movimento_Prod_Serv = 50, .Serie = "S1", .Ordem_Prod_Serv_Serie = 8}
+        Origem.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Lote.Add(Lote)
+        Origem.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Serie.Add(Serie)
+
+        Dim Venda As New Classe_Movimento_Saida_Tela_Saida(True)
+        Venda.Linha = New Movimento
+        Venda.Importar_Itens({Origem}, Nothing)
+        Venda.Importar_Itens({Origem}, Nothing)
+        Assert.Equal(2, Venda.Controlador_Itens.Lista_Sem_Excluidos.Count)
+        For Each Copia In Venda.Controlador_Itens.Lista_Sem_Excluidos
+            Dim Lote_Copia = Assert.Single(Copia.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Lote)
+            Dim Serie_Copia = Assert.Single(Copia.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Serie)
+            Assert.Equal({"L-77", "7", "2", "0", "0", "0"}, {Lote_Copia.Lote, CStr(Lote_Copia.Ordem_Prod_Serv_Lote), CStr(Lote_Copia.Quantidade_Itens), CStr(Lote_Copia.Ordem), CStr(Lote_Copia.Ordem_Movimento_Prod_Serv), CStr(Lote_Copia.Ordem_Movimento)})
+            Assert.Equal({"S1", "8", "0", "0", "0"}, {Serie_Copia.Serie, CStr(Serie_Copia.Ordem_Prod_Serv_Serie), CStr(Serie_Copia.Ordem), CStr(Serie_Copia.Ordem_Movimento_Prod_Serv), CStr(Serie_Copia.Ordem_Movimento)})
+        Next
+        Assert.Same(Lote, Assert.Single(Origem.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Lote))
+        Assert.Same(Serie, Assert.Single(Origem.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Serie))
+        Assert.Equal({5, 900, 50}, {Lote.Ordem, Lote.Ordem_Movimento, Lote.Ordem_Movimento_Prod_Serv})
+    End Sub
+
     <Fact>
     Public Sub Estoque_Soma_Os_Itens_Do_Produto_E_Conta_O_Ja_Efetivado()
         Dim Item = Function(Ordem As Integer, Qtde As Decimal, Efetivado As Boolean)

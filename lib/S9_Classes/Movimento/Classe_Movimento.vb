@@ -1379,8 +1379,19 @@ Public MustInherit Class Classe_Movimento
     ''' </summary>
     Public Function Copia_Item(Origem As Movimento_Item, Optional Manter_Estoque_Efetivado As Boolean = False, Optional Outra_Operacao As Boolean = False) As Movimento_Item
         Dim Novo = Controlador_Itens.Instanciar_Linha()
-        JaltaRio_Funcoes.Objetos.Transfere_Dados(Origem.Linha_Banco_Dados, Novo.Linha_Banco_Dados, {"Ordem", "Ordem_Movimento", "Numero_Linha", "Linha_Excluida"}.
-                                                 Concat(If(Outra_Operacao, Campos_CFOP_Impostos, {})).ToArray(), Nothing, True)
+        JaltaRio_Funcoes.Objetos.Transfere_Dados(Origem.Linha_Banco_Dados, Novo.Linha_Banco_Dados, {"Ordem", "Ordem_Movimento", "Numero_Linha", "Linha_Excluida",
+                                                 "NView_Movimento_Prod_Serv_Lote", "NView_Movimento_Prod_Serv_Serie"}.Concat(If(Outra_Operacao, Campos_CFOP_Impostos, {})).ToArray(), Nothing, True)
+        ' The copy's lots and serial numbers are rows of its own, with the source's lots and serial numbers.
+        For Each Lote In Origem.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Lote
+            JaltaRio_Funcoes.Objetos.Transfere_Dados(Lote, Novo.Controlador_Movimento_Item_Lote.Linha, {"Ordem", "Ordem_Movimento", "Ordem_Movimento_Prod_Serv"}, Nothing, True)
+            Novo.Controlador_Movimento_Item_Lote.Gravar_Linha()
+            Novo.Controlador_Movimento_Item_Lote.Nova_Linha()
+        Next
+        For Each Serie In Origem.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Serie
+            JaltaRio_Funcoes.Objetos.Transfere_Dados(Serie, Novo.Controlador_Movimento_Item_Serie.Linha, {"Ordem", "Ordem_Movimento", "Ordem_Movimento_Prod_Serv"}, Nothing, True)
+            Novo.Controlador_Movimento_Item_Serie.Gravar_Linha()
+            Novo.Controlador_Movimento_Item_Serie.Nova_Linha()
+        Next
         If Not Manter_Estoque_Efetivado Then Novo.Linha_Banco_Dados.Estoque_Efetivado = 0
         Novo.Linha_Banco_Dados.Efetivado_Financeiro = False
         Novo.Controlador_Movimento_Item = Controlador_Itens

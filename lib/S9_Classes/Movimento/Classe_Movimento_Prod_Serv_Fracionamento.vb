@@ -166,20 +166,21 @@ Public Class Classe_Movimento_Prod_Serv_Fracionamento
     End Sub
 
     ''' <summary>
-    ''' One movement of the fractioning, effected in stock, with its item; the operation chosen (Ordem_Operacao) gives its
-    ''' kind, and its search row keeps the operation as every movement's does.
+    ''' One movement of the fractioning, with the branch's next number (Proxima_Sequencia), effected in stock, with its item;
+    ''' the operation chosen (Ordem_Operacao) gives its kind, and its search row keeps the number and the operation as every
+    ''' movement's does.
     ''' </summary>
     Private Shared Sub Lancar(Contexto As S9DbContext, Ordem_Filial As Integer, Ordem_Cli_For As Integer, Operacao As Tipos_Operacao, Ordem_Operacao As Integer, Observacao As String, Produto As Prod_Serv, Quantidade As Decimal)
         Dim Dados_Operacao = Contexto.Set(Of Operacoes)().AsNoTracking().Where(Function(O) O.Ordem = Ordem_Operacao).Select(Function(O) New With {O.Ordem, O.Tipo}).FirstOrDefault()
         Dim Movimento As New Movimento With {.Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Ordem_Cli_For, .Data = Date.Today, .Efetivado_Estoque = True,
+                                             .Sequencia = Classe_Movimento.Proxima_Sequencia(Contexto.Set(Of Movimento)(), Ordem_Filial),
                                              .Entrada_Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Operacao)), .Observacao = Observacao,
                                              .Tipo_Operacao = Dados_Operacao?.Tipo}
         Contexto.Set(Of Movimento)().Add(Movimento)
         Contexto.SaveChanges()
-        Contexto.Set(Of View_Movimento_Pesquisa)().Add(New View_Movimento_Pesquisa With {
-            .Ordem = Movimento.Ordem, .Ordem_Movimento = Movimento.Ordem, .Data = Movimento.Data, .Ordem_Cli_For = Ordem_Cli_For, .Ordem_Filial = Ordem_Filial,
-            .Ordem_Operacao = If(Dados_Operacao Is Nothing, 0, Dados_Operacao.Ordem), .Tipo = Movimento.Tipo_Operacao, .Tipo_Operacao = Movimento.Tipo_Operacao,
-            .Entrada_Saida = Movimento.Entrada_Saida, .Estoque_Efetivado = True})
+        Dim Pesquisa = View_Movimento_Pesquisa.Do_Movimento(Movimento)
+        Pesquisa.Ordem_Operacao = If(Dados_Operacao Is Nothing, 0, Dados_Operacao.Ordem)
+        Contexto.Set(Of View_Movimento_Pesquisa)().Add(Pesquisa)
         Contexto.Set(Of View_Movimento_Prod_Serv)().Add(New View_Movimento_Prod_Serv With {
             .Ordem_Movimento = Movimento.Ordem, .Ordem_Prod_Serv = Produto.Ordem, .Codigo = Produto.Codigo, .Nome = Produto.Nome, .Tipo = Produto.Tipo,
             .Quantidade = Quantidade, .Estoque_Efetivado = Quantidade})
