@@ -89,12 +89,7 @@ Public Class Impostos_Itens_Testes
             Sub()
                 Dim Compra As New Classe_Movimento_Entrada_Tela_Entrada
                 For Each Quem_Paga In {CStr(S9_Ambiente.Enumerador.Tipo_Recebimento_Frete.Pago_Junto), Nothing}
-                    Compra.Nova_Linha()
-                    Dim Item = Compra.Controlador_Itens.Instanciar_Linha()
-                    Item.Linha_Banco_Dados.Tipo = "P"
-                    Item.Quantidade = 10D
-                    Item.Preco_Unitario = 8.5D
-                    Compra.Controlador_Itens.Lista_Adiciona_Linha(Item)
+                    Nova_Compra_De_P1(Compra)
                     Compra.Linha.Tipo_Recebimento_Frete_Enum = Quem_Paga
                     Compra.Linha.Frete_Valor_Separado_Somado = 20D
                     Compra.Linha.Frete_Descricao_Conta = "Frete " & If(Quem_Paga, "sem quem paga")
@@ -113,6 +108,71 @@ Public Class Impostos_Itens_Testes
         Assert.Equal({"4", "4"}, Inseridas("Movimento_Entrega", "Ordem_Transportadora"))
         Assert.Equal({"Frete 2"}, Inseridas("Financeiro_Contas", "Descricao"))
         Assert.Equal({"7"}, Inseridas("Financeiro_Contas", "Ordem_Cli_For"))
+    End Sub
+
+    ''' <summary>
+    ''' On one entry screen: carrier 1 (customer 4) and 50,00 of freight paid with the receipt, "Informar Pagamento" and 50,00
+    ''' paid; then carrier 2 (customer 5) typed: a save writes no payable to carrier 1, the receipt's check refuses the freight
+    ''' unpaid, and "Informar Pagamento" is of customer 5 and 50,00, of 60,00 once the freight is 60,00, and pressed again with
+    ''' nothing changed keeps what was paid; saved twice more, the entry has one payable, to customer 5, of 60,00.
+    ''' </summary>
+    <Fact>
+    Public Sub Pagamento_Do_Frete_Segue_A_Transportadora_E_O_Valor_Mostrados()
+        Dim Informados As New List(Of Decimal), Mesmo_Pagamento As Boolean
+        Dim Transportadoras As New Dictionary(Of String, IEnumerable)
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Compra As New Classe_Movimento_Entrada_Tela_Entrada
+                Nova_Compra_De_P1(Compra)
+                Compra.Linha.Tipo_Recebimento_Frete_Enum = CStr(S9_Ambiente.Enumerador.Tipo_Recebimento_Frete.Pago_Junto)
+                Compra.Linha.Frete_Descricao_Conta = "Frete NF 77"
+                Dim Digitar = Sub(Ordem As Integer, Cliente As Integer, Valor As Decimal)
+                                  Transportadoras("View_Frete_Transporte_Transportadora") = {New View_Frete_Transporte_Transportadora With {.Ordem = Ordem, .Codigo = CStr(Ordem), .Nome = "T" & Ordem, .Ordem_Cli_For = Cliente}}
+                                  Campos_Ligados_Testes.Escrever(Compra, Campos_Ligados_Testes.Caminho("UC_Frete_Entrada", "Busca_Transportadora", "Text"), CStr(Ordem))
+                                  Campos_Ligados_Testes.Escrever(Compra, Campos_Ligados_Testes.Caminho("UC_Frete_Entrada", "Valor_Pago_Separado", "Valor"), Valor)
+                              End Sub
+                Dim Informar = Function() As Classe_Formas_Recebimento_Pagamento_v2
+                                   Dim Formas = Compra.Controlador_Formas_Recebimento_Pagamento_Frete
+                                   Informados.AddRange({Formas.Linha.Ordem_Cli_For, Formas.Total_Contas})
+                                   Return Formas
+                               End Function
+                Dim Pagar = Sub(Formas As Classe_Formas_Recebimento_Pagamento_v2)
+                                Formas.Controlador_Parcelamento.Lista_Formas_Contas.Add(
+                                    New Financeiro_Formas_Recebimento_Pagamento_Contas_v2 With {.Tipo = "1", .Valor = Formas.Total_Contas, .Numero_Parcela = 1, .Quantidade_Parcelas = 1, .Data_Vencimento = #7/10/2026#})
+                                Formas.Confirmar_Recebimento(True)
+                            End Sub
+                Digitar(1, 4, 50D)
+                Pagar(Informar())
+                Dim Gravar_Entrada = Sub()
+                                         Compra.Gravar()
+                                         Compra.Linha.Efetivando_Financeiro = True
+                                         Compra.Efetiva_GravaAsync().Wait()
+                                     End Sub
+                Digitar(2, 5, 50D)
+                Gravar_Entrada()
+                Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Incorreto)(Sub() Compra.Controlador_Formas_Recebimento_Pagamento_Frete.Validar_Dados())
+                Informar()
+                Digitar(2, 5, 60D)
+                Dim Pagamento = Informar()
+                Pagar(Pagamento)
+                Mesmo_Pagamento = Informar() Is Pagamento AndAlso Pagamento.Valor_Faltante = 0
+                Gravar_Entrada()
+                Gravar_Entrada()
+            End Sub, Transportadoras)
+        Assert.Equal({4D, 50D, 5D, 50D, 5D, 60D, 5D, 60D}, Informados)
+        Assert.True(Mesmo_Pagamento)
+        Dim Contas = Servidor.Comandos.Select(Function(C, I) If(C.StartsWith("INSERT [dbo].[Financeiro_Contas]("), Servidor.Valores(I), Nothing)).Where(Function(V) V IsNot Nothing)
+        Assert.Equal({"5", "60"}, Contas.SelectMany(Function(V) {CStr(V("Ordem_Cli_For")), CStr(V("Valor_Total"))}))
+    End Sub
+
+    ''' <summary>A new purchase on the entry screen Compra, of P1 10 x 8,50.</summary>
+    Private Shared Sub Nova_Compra_De_P1(Compra As Classe_Movimento_Entrada_Tela_Entrada)
+        Compra.Nova_Linha()
+        Dim Item = Compra.Controlador_Itens.Instanciar_Linha()
+        Item.Linha_Banco_Dados.Tipo = "P"
+        Item.Quantidade = 10D
+        Item.Preco_Unitario = 8.5D
+        Compra.Controlador_Itens.Lista_Adiciona_Linha(Item)
     End Sub
 
 End Class

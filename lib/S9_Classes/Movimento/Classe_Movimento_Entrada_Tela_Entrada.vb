@@ -48,15 +48,19 @@ Public Class Classe_Movimento_Entrada_Tela_Entrada
 
     ''' <summary>
     ''' The payment of the freight paid apart from the purchase (Linha.Frete_Valor_Separado_Somado):
-    ''' a payable to the customer/supplier of the delivery's carrier, kept apart from the purchase's own payment.
+    ''' a payable to the customer/supplier of the delivery's carrier, kept apart from the purchase's own payment. A payment
+    ''' not yet written whose account is no longer the carrier's customer and the freight value shown is dropped for a new one.
     ''' </summary>
     Public ReadOnly Property Controlador_Formas_Recebimento_Pagamento_Frete As Classe_Formas_Recebimento_Pagamento_v2
         Get
-            If _Controlador_Formas_Recebimento_Pagamento_Frete Is Nothing Then
-                Dim Transportadora = CInt(If(Controlador_Movimento_Entrega.Detalhe_Transportadora.Valor_Adicional, 0))
+            Dim Formas = _Controlador_Formas_Recebimento_Pagamento_Frete
+            Dim Transportadora = CInt(If(Controlador_Movimento_Entrega.Detalhe_Transportadora.Valor_Adicional, 0))
+            Dim Valor = If(Linha Is Nothing, 0D, Linha.Frete_Valor_Separado_Somado)
+            If Formas Is Nothing OrElse Formas.Linha.Ordem = 0 AndAlso
+               (Formas.Total_Contas <> Valor OrElse Formas.Lista_Informacoes_Contas.Any(Function(C) C.Ordem_Cli_For <> Transportadora)) Then
                 _Controlador_Formas_Recebimento_Pagamento_Frete = New Classe_Formas_Recebimento_Pagamento_v2(
                     Financeiro.Pagar_Receber.Pagar, Financeiro.Tela_De_Origem.Entradas, Transportadora,
-                    If(Linha Is Nothing, 0, Linha.Ordem_Filial), If(Linha Is Nothing, 0D, Linha.Frete_Valor_Separado_Somado))
+                    If(Linha Is Nothing, 0, Linha.Ordem_Filial), Valor)
             End If
             Return _Controlador_Formas_Recebimento_Pagamento_Frete
         End Get
@@ -70,7 +74,7 @@ Public Class Classe_Movimento_Entrada_Tela_Entrada
     ''' </summary>
     Protected Overrides Sub Gravar_Pagamento_Frete()
         Dim Formas = _Controlador_Formas_Recebimento_Pagamento_Frete
-        If Formas Is Nothing OrElse Formas.Linha.Ordem <> 0 OrElse Linha.Frete_Valor_Separado_Somado = 0 OrElse
+        If Formas Is Nothing OrElse Formas IsNot Controlador_Formas_Recebimento_Pagamento_Frete OrElse Formas.Linha.Ordem <> 0 OrElse Linha.Frete_Valor_Separado_Somado = 0 OrElse
            Not {CStr(Tipo_Recebimento_Frete.Com_CIF), CStr(Tipo_Recebimento_Frete.Pago_Junto)}.Contains(Linha.Tipo_Recebimento_Frete_Enum) Then Exit Sub
         Formas.Confirmar_Recebimento(False)
         Dim Data = If(Formas.Linha.Data, Date.Today)
