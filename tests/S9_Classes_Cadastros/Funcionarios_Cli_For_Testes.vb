@@ -19,10 +19,11 @@ Public Class Funcionarios_Cli_For_Testes
 
     <Fact>
     Public Sub Fornecedor_Do_Funcionario_Aparece_Ao_Carregar_E_O_Codigo_Digitado_E_Gravado()
-        ' The company tab's supplier boxes show the controller's supplier: employee 50's when loaded; 900 typed for 51 is written.
+        ' The company tab's supplier boxes show the controller's supplier: employee 50's when loaded; 900 typed for 51 is
+        ' written, and the box emptied and saved again removes the link.
         Assert.Equal("Detalhe_Cli_For.Valor_Chave", Campos_Ligados_Testes.Caminho("UC_Funcionarios_Empresa", "Codigo_Fornecedor", "Text"))
         Assert.Equal("Detalhe_Cli_For.Valor_Detalhe", Campos_Ligados_Testes.Caminho("UC_Funcionarios_Empresa", "Nome_Fornecedor", "Text"))
-        Dim Nome As Object = Nothing
+        Dim Nome As Object = Nothing, Vinculo = -1
         Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
                                                                 Dim Controlador As New Classe_Funcionarios With {.Linha = New Funcionarios With {.Ordem = 50, .Ordem_Cli_For = 7}}
                                                                 Nome = Controlador.Detalhe_Cli_For.Valor_Detalhe
@@ -30,9 +31,13 @@ Public Class Funcionarios_Cli_For_Testes
                                                                 Controlador.Linha.Codigo = "51" : Controlador.Linha.Nome = "Bia" : Controlador.Linha.Apelido = "Bia" : Controlador.Linha.Senha = "x"
                                                                 Controlador.Detalhe_Cli_For.Valor_Chave = "900"
                                                                 Controlador.Gravar_Linha()
+                                                                Controlador.Detalhe_Cli_For.Valor_Chave = ""
+                                                                Controlador.Gravar_Linha()
+                                                                Vinculo = Controlador.Linha.Ordem_Cli_For
                                                             End Sub, New Dictionary(Of String, IEnumerable) From {{"Cli_For", {New Cli_For With {.Ordem = 7, .Codigo = "900", .Nome = "Ana Fornecimentos"}}}})
         Assert.Equal("Ana Fornecimentos", Nome)
         Assert.Equal(7, Servidor.Inserida("Funcionarios")("Ordem_Cli_For"))
+        Assert.Equal(0, Vinculo)
     End Sub
 
     ''' <summary>

@@ -122,7 +122,11 @@ Public Class Transferencia_Testes
         Assert.Contains(3, Servidor.Valores(Busca).Values)
     End Sub
 
-    ''' <summary>Received with supplier 77 chosen, the entry is looked up as 77's, not as the transfer movement's own customer (55).</summary>
+    ''' <summary>
+    ''' Supplier 201 chosen in the box (as its search sets it), the transfer loaded (its movement's customer is 55) and
+    ''' received, twice on one screen: each entry is written for 201, read by its key (the server answers any read of
+    ''' Cli_For with 201's row).
+    ''' </summary>
     <Fact>
     Public Sub Transferencia_Recebida_E_Do_Fornecedor_Escolhido()
         Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
@@ -132,17 +136,21 @@ Public Class Transferencia_Testes
                 Receber.Detalhes_Transferencia.Valor_Salvar = 1
                 Receber.Detalhe_Operacao_Entrada.Desabilita_Buscas = True
                 Receber.Detalhe_Operacao_Entrada.Valor_Salvar = 4
-                Receber.Controlador_Transferencia.Ordem_Cli_For = 77
-                Try
+                Receber.Controlador_Transferencia.Ordem_Cli_For = 201
+                Receber.Controlador_Transferencia.Codigo_Cli_For = "201"
+                For Vez = 1 To 2
+                    Receber.Carregar_Transferencia_Confirmacao()
                     Receber.Receber_Transferencia(Nothing)
-                Catch
-                End Try
+                Next
             End Sub, New Dictionary(Of String, IEnumerable) From {
                 {"Movimento", {New S9_Classe_Dados.Movimento With {.Ordem = 1, .Ordem_Cli_For = 55, .Ordem_Filial = 1, .Entrada_Saida = "S"}}},
                 {"Movimento_Transferencias", {New S9_Classe_Dados.Movimento_Transferencias With {.Ordem_Movimento = 1, .Ordem_Filial_Para = 3,
                     .Situacao = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Situacao_Transferencia.Efetivada))}}},
+                {"Cli_For", {New S9_Classe_Dados.Cli_For With {.Ordem = 201, .Codigo = "201", .Nome = "Fornecedor Um"}}},
                 {"Operacoes", {New S9_Classe_Dados.Operacoes With {.Ordem = 4, .Entrada_Saida = "E"}}}})
-        Assert.Contains(Servidor.Valores, Function(V) V.Values.Contains(77))
+        Dim Entradas = Servidor.Valores.Where(Function(V, I) Servidor.Comandos(I).StartsWith("INSERT [dbo].[Movimento]("))
+        Assert.Equal({201, 201}, Entradas.Select(Function(V) CInt(V("Ordem_Cli_For"))))
+        Assert.Equal(2, Servidor.Valores.Where(Function(V, I) Servidor.Comandos(I).Contains("FROM [dbo].[Cli_For]") AndAlso V.Values.Contains(201)).Count())
     End Sub
 
 End Class

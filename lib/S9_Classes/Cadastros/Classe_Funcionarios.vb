@@ -282,9 +282,7 @@ Public Class Classe_Funcionarios
     ''' </summary>
     Public Overrides Sub Gravar_Linha()
         Validar()
-        If _Detalhe_Cli_For IsNot Nothing AndAlso IsNumeric(_Detalhe_Cli_For.Valor_Salvar) Then
-            Linha.Ordem_Cli_For = CInt(_Detalhe_Cli_For.Valor_Salvar)
-        End If
+        If _Detalhe_Cli_For IsNot Nothing Then Linha.Ordem_Cli_For = If(IsNumeric(_Detalhe_Cli_For.Valor_Salvar), CInt(_Detalhe_Cli_For.Valor_Salvar), 0)
         Dim Ordem_Anterior = Linha.Ordem
         MyBase.Gravar_Linha()
         Gravar_Sublistas(Ordem_Anterior)

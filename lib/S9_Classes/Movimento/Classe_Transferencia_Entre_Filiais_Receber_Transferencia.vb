@@ -7,7 +7,7 @@ Imports S9_Utilitarios_Dados
 ''' The receiving of a transfer sent to this branch: the transfer chosen (Detalhes_Transferencia,
 ''' its movement's key) is read into Controlador_Transferencia, and Receber_Transferencia enters
 ''' its items in this branch as an entry of the entry operation (Detalhe_Operacao_Entrada) from the
-''' supplier chosen (Controlador_Transferencia.Ordem_Cli_For), marking the transfer received. As a
+''' supplier the box shows (Controlador_Transferencia.Codigo_Cli_For), marking the transfer received. As a
 ''' search controller it lists the effected transfers to this branch not yet received.
 ''' A transfer may also come as the file the sending branch wrote (Arquivo_Transferencia, .ts9;
 ''' Tipo_Transferencia_Arquivo): Validar_Itens_Arquivo_Transferencia reads its items, and the
@@ -139,14 +139,14 @@ Public Class Classe_Transferencia_Entre_Filiais_Receber_Transferencia
     ''' supplier chosen, and marks the transfer received by that entry. An item refused stops it.
     ''' </summary>
     Public Sub Receber_Transferencia(Tela As System.Windows.Threading.Dispatcher)
-        ' The supplier is the one chosen: reading the transfer again puts back its movement's own.
-        Dim Ordem_Fornecedor = Controlador_Transferencia.Ordem_Cli_For
         Dim De_Arquivo = Tipo_Transferencia = Tipo_Transferencia_Arquivo
         If De_Arquivo Then
             If _Arquivo_Validado = "" OrElse _Arquivo_Validado <> Caminho_Arquivo Then Validar_Itens_Arquivo_Transferencia(Tela)
         Else
             Carregar_Transferencia_Confirmacao()
         End If
+        ' The supplier is the one the box shows (Codigo_Cli_For): Ordem_Cli_For is the customer of the transfer read (Carregar).
+        Dim Ordem_Fornecedor = If(Controlador_Transferencia.Controlador_Cli_For.Acha1_Movimento_Codigo(Controlador_Transferencia.Codigo_Cli_For), Controlador_Transferencia.Controlador_Cli_For.Linha.Ordem, 0)
         Dim Ordem_Operacao = Classe_Configuracoes_Filtros_Movimento.Ordem_Detalhe(Detalhe_Operacao_Entrada)
         If Ordem_Operacao = 0 Then Throw New Campo_Obrigatorio_Branco("Operação de Entrada", "Informe a operação de entrada.")
         If Ordem_Fornecedor = 0 Then Throw New Campo_Obrigatorio_Branco("Fornecedor", "Informe o fornecedor da entrada.")
