@@ -366,6 +366,9 @@ Partial Public MustInherit Class UC_Movimento_Prod_Serv_Cabecalho
     ''' <summary>The text and page of the last product search, reopened when the search keeps them.</summary>
     Protected _Ultima_Busca As String = ""
     Protected _Ultima_Pagina As Integer
+    ''' <summary>The text Localiza_Produto last looked up, and for which item (leaving the box does not look it up again).</summary>
+    Private _Texto_Localizado As String
+    Private _Item_Localizado As Movimento_Item
 
     ''' <summary>A scale label's code carries the quantity (not the price) of the item.</summary>
     Protected ReadOnly _Etiqueta_Balanca_Qtde As Boolean
@@ -500,6 +503,7 @@ Partial Public MustInherit Class UC_Movimento_Prod_Serv_Cabecalho
         Dim Item = Controlador_Movimento.Controlador_Itens.Linha
         Busca_ProdServ.Mensagem_Erro = ""
         If String.IsNullOrWhiteSpace(Busca_ProdServ.Text) Then Return False
+        _Texto_Localizado = Busca_ProdServ.Text : _Item_Localizado = Item
 
         Dim Encontrado As Funcoes_Util_Dados.Retorno_Encontra_Produto
         Try
@@ -694,6 +698,17 @@ Partial Public MustInherit Class UC_Movimento_Prod_Serv_Cabecalho
                 e.Handled = True
                 Exibir_Tela_Busca_ProdServ()
         End Select
+    End Sub
+
+    ''' <summary>
+    ''' Leaving the product box finds the code it holds, unless it is the item's own or was just looked up (Enter): the
+    ''' product searches put the code chosen there and move on to the quantity, as Tab or the reader's jump does.
+    ''' </summary>
+    Private Sub Busca_ProdServ_LostFocus(sender As Object, e As RoutedEventArgs) Handles Busca_ProdServ.LostFocus
+        Dim Item = Controlador_Movimento.Controlador_Itens.Linha
+        If _Localizando OrElse Item Is Nothing OrElse String.IsNullOrWhiteSpace(Busca_ProdServ.Text) OrElse Busca_ProdServ.Text.Trim = Item.Linha_Banco_Dados.Codigo OrElse
+           (Item Is _Item_Localizado AndAlso Busca_ProdServ.Text = _Texto_Localizado) Then Exit Sub
+        Localiza_Produto()
     End Sub
 
     Private Sub Cabecalho_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.PreviewKeyDown
