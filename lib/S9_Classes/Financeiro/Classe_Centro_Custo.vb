@@ -1,4 +1,5 @@
 Imports S9_Classe_Dados
+Imports S9_Excecao.Excecoes.Validacao
 
 ''' <summary>
 ''' The cost centres (table Centro_Custo): code and name, and their split among departments.
@@ -41,6 +42,20 @@ Public Class Classe_Centro_Custo
             Envia_Propriedade_Alterada("Habilita_Cabecalho_Lista")
         End Set
     End Property
+
+    ''' <summary>
+    ''' Besides code and name, each department of the split is required, and the shares of a split add up to 100%:
+    ''' over it the screen sends the user to remove a division, short of it to add one.
+    ''' </summary>
+    Protected Overrides Sub Validar_Obrigatorios()
+        MyBase.Validar_Obrigatorios()
+        If Not Controlador_Departamento.Lista_Tem_Registros Then Exit Sub
+        Dim Divisao = Controlador_Departamento.Lista.Cast(Of View_Centro_Custo_Departamento)().ToList()
+        If Divisao.Any(Function(D) D.Ordem_Departamento = 0) Then Throw New Campo_Obrigatorio_Branco("Departamento")
+        Dim Total = Divisao.Sum(Function(D) D.Percentual)
+        If Total > 100D Then Throw New Campo_Incorreto("Percentual Maior", "A soma dos percentuais dos departamentos (" & Total.ToString("N2") & "%) passa de 100%.")
+        If Total < 100D Then Throw New Campo_Incorreto("Percentual Menor", "A soma dos percentuais dos departamentos (" & Total.ToString("N2") & "%) não chega a 100%.")
+    End Sub
 
     ''' <summary>Writes the centre, then its departments (a new centre gets its Ordem when first written).</summary>
     Public Overrides Sub Gravar_Linha()
