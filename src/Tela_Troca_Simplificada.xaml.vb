@@ -81,6 +81,14 @@ Public Class Tela_Troca_Simplificada : Inherits UserControl
         ' are assigned.
         _UC_Lancamento = Slider_Menu.Retorna_UserControl(Of UC_Movimento_Troca_Simplificada_Lancar)()
         _UC_Saidas = Slider_Menu.Retorna_UserControl(Of UC_Movimento_Troca_Simplificada_Encontrar)()
+        ' The products given back are typed in the second tab through the exchange's item header, on a return movement of
+        ' its own (on the sale's database) from which each item goes to the return of the document it was sold in.
+        Dim Devolucao As New Classe_Entrada_Tela_Troca_Simplificada(Controlador_Movimento.Transacao.Conexao)
+        Devolucao.Controlador_Itens.Nova_Linha()
+        _UC_Prod_Serv = New UC_Movimento_Troca_Simplificada_Prod_Serv_Cabecalho(Devolucao,
+                                                                                 New UC_Movimento_Prod_Serv_Cabecalho.Movimento_Prod_Serv_Cabecalho_Configuracoes With {.TEXTO_LABEL_PROD_SERV = "Produto"},
+                                                                                 Tela_Pai.Grid_Raiz, Tela_Pai.Grid_Em_Si, Controlador_Movimento)
+        _UC_Lancamento.Grid_Prod_Serv.Children.Add(_UC_Prod_Serv)
 
         Desabilitar_Conteudo_Abas()
         Carrega_Dados_Cabecalho()
