@@ -38,27 +38,27 @@ Partial Public Class UC_Movimento_Prod_Serv_Cabecalho_Saida
             End If
 
             ' Salva os valores do detalhe técnico
-            If (Controlador_Movimento.Configuracoes_Movimento.PERMITIR_SERVICOS AndAlso Me.Controlador_Configuracoes_Prod_Serv_Cabecalho.MANTER_TECNICO1 AndAlso (Me.Controlador_Movimento.Controlador_Itens.Linha.Linha_Banco_Dados.Tipo = Ex_Enumeradores.Ler_Codigo(Tipos_Prod_Serv.Serv_Det_Tecnico))) Then
-                If Me.Controlador_Movimento.Controlador_Itens.Linha.Detalhe_Tecnico1 Is Nothing OrElse Me.Controlador_Movimento.Controlador_Itens.Linha.Detalhe_Tecnico1.Valor_Salvar Is Nothing Then
+            If (Controlador_Movimento.Configuracoes_Movimento.PERMITIR_SERVICOS AndAlso Me.Controlador_Configuracoes_Prod_Serv_Cabecalho.MANTER_TECNICO1 AndAlso (_Item.Linha_Banco_Dados.Tipo = Ex_Enumeradores.Ler_Codigo(Tipos_Prod_Serv.Serv_Det_Tecnico))) Then
+                If _Item.Detalhe_Tecnico1 Is Nothing OrElse _Item.Detalhe_Tecnico1.Valor_Salvar Is Nothing Then
                     ' Me. refers to the class field, not the local of the same name. A missing
                     ' technician clears the field, so nothing is carried to the next line.
                     Me._Detalhes_Tecnico1 = Nothing
                 Else
                     _Detalhes_Tecnico1 = New Classe_Codigo_Ordem
-                    _Detalhes_Tecnico1.Codigo = Me.Controlador_Movimento.Controlador_Itens.Linha.Detalhe_Tecnico1.Valor_Chave
-                    _Detalhes_Tecnico1.Ordem = Me.Controlador_Movimento.Controlador_Itens.Linha.Detalhe_Tecnico1.Valor_Salvar
-                    _Detalhes_Tecnico1.Nome = Me.Controlador_Movimento.Controlador_Itens.Linha.Detalhe_Tecnico1.Valor_Detalhe
+                    _Detalhes_Tecnico1.Codigo = _Item.Detalhe_Tecnico1.Valor_Chave
+                    _Detalhes_Tecnico1.Ordem = _Item.Detalhe_Tecnico1.Valor_Salvar
+                    _Detalhes_Tecnico1.Nome = _Item.Detalhe_Tecnico1.Valor_Detalhe
                     Me._Detalhes_Tecnico1 = _Detalhes_Tecnico1
                 End If
             End If
-            If (Controlador_Movimento.Configuracoes_Movimento.PERMITIR_SERVICOS AndAlso Me.Controlador_Configuracoes_Prod_Serv_Cabecalho.MANTER_TECNICO2 AndAlso (Me.Controlador_Movimento.Controlador_Itens.Linha.Linha_Banco_Dados.Tipo = Ex_Enumeradores.Ler_Codigo(Tipos_Prod_Serv.Serv_Det_Tecnico))) Then
-                If Me.Controlador_Movimento.Controlador_Itens.Linha.Detalhe_Tecnico2 Is Nothing OrElse Me.Controlador_Movimento.Controlador_Itens.Linha.Detalhe_Tecnico2.Valor_Salvar Is Nothing Then
+            If (Controlador_Movimento.Configuracoes_Movimento.PERMITIR_SERVICOS AndAlso Me.Controlador_Configuracoes_Prod_Serv_Cabecalho.MANTER_TECNICO2 AndAlso (_Item.Linha_Banco_Dados.Tipo = Ex_Enumeradores.Ler_Codigo(Tipos_Prod_Serv.Serv_Det_Tecnico))) Then
+                If _Item.Detalhe_Tecnico2 Is Nothing OrElse _Item.Detalhe_Tecnico2.Valor_Salvar Is Nothing Then
                     Me._Detalhes_Tecnico2 = Nothing
                 Else
                     _Detalhes_Tecnico2 = New Classe_Codigo_Ordem
-                    _Detalhes_Tecnico2.Codigo = Me.Controlador_Movimento.Controlador_Itens.Linha.Detalhe_Tecnico2.Valor_Chave
-                    _Detalhes_Tecnico2.Ordem = Me.Controlador_Movimento.Controlador_Itens.Linha.Detalhe_Tecnico2.Valor_Salvar
-                    _Detalhes_Tecnico2.Nome = Me.Controlador_Movimento.Controlador_Itens.Linha.Detalhe_Tecnico2.Valor_Detalhe
+                    _Detalhes_Tecnico2.Codigo = _Item.Detalhe_Tecnico2.Valor_Chave
+                    _Detalhes_Tecnico2.Ordem = _Item.Detalhe_Tecnico2.Valor_Salvar
+                    _Detalhes_Tecnico2.Nome = _Item.Detalhe_Tecnico2.Valor_Detalhe
                     Me._Detalhes_Tecnico2 = _Detalhes_Tecnico2
                 End If
             End If
@@ -70,7 +70,7 @@ Partial Public Class UC_Movimento_Prod_Serv_Cabecalho_Saida
             Me.Controlador_Configuracoes_Prod_Serv_Cabecalho.VISUALIZAR_FCI = False
 
             ' Inicializando campos
-            Dim _Ordem_Tabela_Preco As Integer = Me.Controlador_Movimento.Controlador_Itens.Linha.Linha_Banco_Dados.Ordem_Tabela_Preco
+            Dim _Ordem_Tabela_Preco As Integer = _Item.Linha_Banco_Dados.Ordem_Tabela_Preco
             ' Ordem_Tabela_Preco is read before Nova_Linha replaces Linha, so it still holds
             ' the just-added item's price table. A nonzero table on the client then overrides
             ' it.

@@ -344,7 +344,12 @@ Public Class UC_Movimento_Prod_Serv_Cabecalho_Saida
 
     Protected Overrides Async Function Concluir_Adicionar(Adicionou_Na_Lista As Boolean, Linha_Edicao As Movimento_Item) As Task
 
-        MyBase.Concluir_Adicionar(Adicionou_Na_Lista, Linha_Edicao)
+        ' The item was written by Confirma_Prod_Serv, so the sale's finishing only prepares the next line (in place of the
+        ' base's defaults); the product box is cleared and the header goes back to adding, as the base does.
+        Await Concluir_Adicionar(True, DirectCast(Linha_Edicao, Movimento_Item_Saida))
+        Busca_ProdServ.Text = ""
+        Busca_ProdServ.Mensagem_Erro = ""
+        Await Mudando_Para_Adicionando()
 
     End Function
 
