@@ -344,12 +344,10 @@ Public Class UC_Movimento_Prod_Serv_Cabecalho_Saida
 
     Protected Overrides Async Function Concluir_Adicionar(Adicionou_Na_Lista As Boolean, Linha_Edicao As Movimento_Item) As Task
 
-        ' The item was written by Confirma_Prod_Serv, so the sale's finishing only prepares the next line (in place of the
-        ' base's defaults); the product box is cleared and the header goes back to adding, as the base does.
+        ' The item was written by Confirma_Prod_Serv, so the sale's finishing only keeps the technicians and prepares the
+        ' next line; the base then gives it the screen's defaults (Retorna_Dados_*), clears the product box and goes back to adding.
         Await Concluir_Adicionar(True, DirectCast(Linha_Edicao, Movimento_Item_Saida))
-        Busca_ProdServ.Text = ""
-        Busca_ProdServ.Mensagem_Erro = ""
-        Await Mudando_Para_Adicionando()
+        Await MyBase.Concluir_Adicionar(Adicionou_Na_Lista, Linha_Edicao)
 
     End Function
 
