@@ -344,7 +344,10 @@ Public Class UC_Movimento_Prod_Serv_Cabecalho_Saida
 
     Protected Overrides Async Function Concluir_Adicionar(Adicionou_Na_Lista As Boolean, Linha_Edicao As Movimento_Item) As Task
 
-        MyBase.Concluir_Adicionar(Adicionou_Na_Lista, Linha_Edicao)
+        ' The item was written by Confirma_Prod_Serv, so the sale's finishing only keeps the technicians and prepares the
+        ' next line; the base then gives it the screen's defaults (Retorna_Dados_*), clears the product box and goes back to adding.
+        Await Concluir_Adicionar(True, DirectCast(Linha_Edicao, Movimento_Item_Saida))
+        Await MyBase.Concluir_Adicionar(Adicionou_Na_Lista, Linha_Edicao)
 
     End Function
 
