@@ -158,6 +158,38 @@ Public Class Hub_ProdServ_Testes
         Assert.Equal({2, 5}, Classe_Contagem_Estoque.Itens_A_Acertar(Itens).Select(Function(I) I.Ordem).ToArray())
     End Sub
 
+    ''' <summary>
+    ''' LOT1 with 10 in lot L-77, counted 7 in L-77, and SER1 with S-1 and S-2 in stock, counted S-1: the adjustment's exit
+    ''' takes 3 of L-77 and the serial number S-2 (no longer available), so the lots and serial numbers in stock follow the
+    ''' product's stock.
+    ''' </summary>
+    <Fact>
+    Public Sub Acerto_Da_Contagem_Move_Os_Lotes_E_As_Series_Contados()
+        Dim Iniciada = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Situacao_Contagem.Iniciada))
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Contagem As New Classe_Contagem_Estoque
+                Contagem.Acha1(Function(C) C.Ordem = 5)
+                Contagem.Acertar_Estoque().Wait()
+            End Sub, New Dictionary(Of String, IEnumerable) From {
+                {"Contagem_Estoque", {New Contagem_Estoque With {.Ordem = 5, .Ordem_Filial = 3, .Situacao = Iniciada}}},
+                {"Contagem_Estoque_Itens", {New Contagem_Estoque_Itens With {.Ordem = 11, .Ordem_Prod_Serv = 1, .Qtde_Existente = 10, .Qtde_Digitada = 7},
+                                            New Contagem_Estoque_Itens With {.Ordem = 12, .Ordem_Prod_Serv = 2, .Qtde_Existente = 2, .Qtde_Digitada = 1}}},
+                {"Prod_Serv", {New Prod_Serv With {.Ordem = 1, .Tipo = "L"}, New Prod_Serv With {.Ordem = 2, .Tipo = "S"}}},
+                {"Contagem_Estoque_Itens_Lotes", {New Contagem_Estoque_Itens_Lotes With {.Ordem_Contagem_Estoque_Item = 11, .Lote = "L-77", .Quantidade = 7}}},
+                {"View_Prod_Serv_Lotes", {New View_Prod_Serv_Lotes With {.Ordem = 40, .Ordem_Prod_Serv = 1, .Ordem_Filial = 3, .Lote = "L-77", .Quantidade = 10}}},
+                {"Prod_Serv_Lote", {New Prod_Serv_Lote With {.Ordem = 40, .Ordem_Prod_Serv = 1, .Lote = "L-77"}}},
+                {"Contagem_Estoque_Itens_Series", {New Contagem_Estoque_Itens_Series With {.Ordem_Contagem_Estoque_Item = 12, .Serie = "S-1"}}},
+                {"View_Prod_Serv_Series", {New View_Prod_Serv_Series With {.Ordem = 50, .Ordem_Prod_Serv = 2, .Ordem_Filial = 3, .Serie = "S-1"},
+                                           New View_Prod_Serv_Series With {.Ordem = 51, .Ordem_Prod_Serv = 2, .Ordem_Filial = 3, .Serie = "S-2"}}},
+                {"Prod_Serv_Serie", {New Prod_Serv_Serie With {.Ordem = 51, .Ordem_Prod_Serv = 2, .Serie = "S-2", .Disponivel = True}}}})
+        Assert.Equal("S", CStr(Servidor.Inserida("Movimento")("Entrada_Saida")))
+        Dim Lote = Servidor.Inserida("View_Movimento_Prod_Serv_Lote"), Serie = Servidor.Inserida("View_Movimento_Prod_Serv_Serie")
+        Assert.Equal(New Object() {40, 3D, 3D}, {Lote("Ordem_Prod_Serv_Lote"), Lote("Quantidade_Itens"), Lote("Estoque_Efetivado")})
+        Assert.Equal(New Object() {51, 1D}, {Serie("Ordem_Prod_Serv_Serie"), Serie("Estoque_Efetivado")})
+        Assert.Equal(False, Servidor.Atualizada("Prod_Serv_Serie")("@0"))
+    End Sub
+
     <Fact>
     Public Sub Arquivo_Do_Coletor_Tem_Codigo_E_Quantidade_Por_Linha()
         Dim Lidas = Classe_Contagem_Estoque_Produtos.Ler_Coletor({"123;2", "456", "", "789" & vbTab & "1.5", "abc;x"})

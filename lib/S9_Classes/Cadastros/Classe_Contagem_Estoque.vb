@@ -311,7 +311,8 @@ Public Class Classe_Contagem_Estoque
     ''' <summary>
     ''' Writes the differences of the count into the stock of the branch (an entry movement with the quantities counted
     ''' above the stock, an exit one with those below, their items' stock effected, each of the kind of a stock adjustment:
-    ''' Operacao_Entrada.Inventario, Operacao_Saida.SAIDA_AJUSTE_ESTOQUE) and concludes the count;
+    ''' Operacao_Entrada.Inventario, Operacao_Saida.SAIDA_AJUSTE_ESTOQUE; a lot or serial product's item moves, each way, the
+    ''' lots and serial numbers of Lotes_Series_Do_Acerto) and concludes the count;
     ''' Quantidade_Diferencas tells how many items had a difference.
     ''' </summary>
     Public Function Acertar_Estoque() As Task
@@ -323,8 +324,12 @@ Public Class Classe_Contagem_Estoque
                                 Dim Acertar = Itens_A_Acertar(Contexto.Set(Of Contagem_Estoque_Itens)().Where(Function(I) I.Ordem_Contagem_Estoque = Ordem).ToList())
                                 Dim Ordens = Acertar.Select(Function(I) I.Ordem_Prod_Serv).ToList()
                                 Dim Produtos = Contexto.Set(Of Prod_Serv)().AsNoTracking().Where(Function(P) Ordens.Contains(P.Ordem)).ToList()
+                                Dim Lotes_Series = {True, False}.ToDictionary(Function(Entrada) Entrada, Function(Entrada) Acertar.ToDictionary(Function(I) I, Function(I) Lotes_Series_Do_Acerto(Contexto, I, Produtos.First(Function(P) P.Ordem = I.Ordem_Prod_Serv), Contagem.Ordem_Filial, Entrada)))
                                 For Each Entrada In {True, False}
-                                    Dim Do_Tipo = Acertar.Where(Function(I) (I.Qtde_Digitada.Value > I.Qtde_Existente) = Entrada).ToList()
+                                    Dim Do_Lote_Serie = Lotes_Series(Entrada)
+                                    Dim Quantidades = Acertar.ToDictionary(Function(I) I, Function(I) If(Do_Lote_Serie(I) IsNot Nothing, Do_Lote_Serie(I).Item1.Sum(Function(L) L.Quantidade_Itens) + Do_Lote_Serie(I).Item2.Count,
+                                                                                                    If((I.Qtde_Digitada.Value > I.Qtde_Existente) = Entrada, Math.Abs(I.Qtde_Digitada.Value - I.Qtde_Existente), 0D)))
+                                    Dim Do_Tipo = Acertar.Where(Function(I) Quantidades(I) > 0).ToList()
                                     If Do_Tipo.Count = 0 Then Continue For
                                     Dim Operacao = If(Entrada, Tipos_Operacao.Entrada, Tipos_Operacao.Saida)
                                     Dim Movimento As New Movimento With {.Ordem_Filial = Contagem.Ordem_Filial, .Data = Date.Today, .Efetivado_Estoque = True,
@@ -336,11 +341,20 @@ Public Class Classe_Contagem_Estoque
                                     Contexto.Set(Of View_Movimento_Pesquisa)().Add(View_Movimento_Pesquisa.Do_Movimento(Movimento))
                                     For Each Item In Do_Tipo
                                         Dim Produto = Produtos.First(Function(P) P.Ordem = Item.Ordem_Prod_Serv)
-                                        Dim Quantidade = Math.Abs(Item.Qtde_Digitada.Value - Item.Qtde_Existente)
-                                        Contexto.Set(Of View_Movimento_Prod_Serv)().Add(New View_Movimento_Prod_Serv With {
+                                        Dim Quantidade = Quantidades(Item)
+                                        Dim Linha_Item = Contexto.Set(Of View_Movimento_Prod_Serv)().Add(New View_Movimento_Prod_Serv With {
                                             .Ordem_Movimento = Movimento.Ordem, .Ordem_Prod_Serv = Produto.Ordem, .Codigo = Produto.Codigo, .Nome = Produto.Nome, .Tipo = Produto.Tipo,
                                             .Ordem_Cor = Item.Ordem_Cor, .Ordem_Tamanho = Item.Ordem_Tamanho, .Ordem_Edicao = Item.Ordem_Edicao,
                                             .Quantidade = Quantidade, .Estoque_Efetivado = Quantidade})
+                                        If Do_Lote_Serie(Item) Is Nothing Then Continue For
+                                        For Each Lote In Do_Lote_Serie(Item).Item1
+                                            Lote.Ordem_Movimento = Movimento.Ordem
+                                            Linha_Item.NView_Movimento_Prod_Serv_Lote.Add(Lote)
+                                        Next
+                                        For Each Serie In Do_Lote_Serie(Item).Item2
+                                            Serie.Ordem_Movimento = Movimento.Ordem
+                                            Linha_Item.NView_Movimento_Prod_Serv_Serie.Add(Serie)
+                                        Next
                                     Next
                                     Contexto.SaveChanges()
                                 Next
@@ -354,6 +368,53 @@ Public Class Classe_Contagem_Estoque
                             End Using
                             Envia_Propriedade_Alterada("Permitir_Operacao")
                         End Sub)
+    End Function
+
+    ''' <summary>
+    ''' The lots and serial numbers the adjustment moves of an item of a lot or serial product (Nothing for the others), as a
+    ''' movement's item names them, with the key of the product's lot or serial number: of a lot product, each lot whose
+    ''' quantity counted is above (Entrada) or below what the branch has of it in stock, by the difference (a lot the product
+    ''' has not yet is registered first); of a serial product, the serial numbers counted that the branch has not in stock
+    ''' (Entrada: registered or made available again) or those it has that the count did not find (taken).
+    ''' </summary>
+    Private Shared Function Lotes_Series_Do_Acerto(Contexto As S9DbContext, Item As Contagem_Estoque_Itens, Produto As Prod_Serv, Filial As Integer, Entrada As Boolean) As Tuple(Of List(Of View_Movimento_Prod_Serv_Lote), List(Of View_Movimento_Prod_Serv_Serie))
+        Dim Ordem_Item = Item.Ordem
+        Dim Ordem_Produto As Integer? = Produto.Ordem
+        Dim Lotes As New List(Of View_Movimento_Prod_Serv_Lote), Series As New List(Of View_Movimento_Prod_Serv_Serie)
+        If Produto.Tipo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Tipos_Prod_Serv.Lote)) Then
+            Dim Contados = Contexto.Set(Of Contagem_Estoque_Itens_Lotes)().AsNoTracking().Where(Function(L) L.Ordem_Contagem_Estoque_Item = Ordem_Item).ToList()
+            Dim Em_Estoque = Contexto.Set(Of View_Prod_Serv_Lotes)().AsNoTracking().Where(Function(L) L.Ordem_Prod_Serv = Ordem_Produto AndAlso L.Ordem_Filial = Filial AndAlso L.Quantidade <> 0).ToList()
+            For Each Texto In Contados.Select(Function(L) L.Lote.Trim()).Union(Em_Estoque.Select(Function(L) L.Lote.Trim()), StringComparer.OrdinalIgnoreCase).ToList()
+                Dim Contado = Contados.FirstOrDefault(Function(L) String.Equals(L.Lote.Trim(), Texto, StringComparison.OrdinalIgnoreCase))
+                Dim Diferenca = If(Contado Is Nothing, 0D, Contado.Quantidade) - Em_Estoque.Where(Function(L) String.Equals(L.Lote.Trim(), Texto, StringComparison.OrdinalIgnoreCase)).Sum(Function(L) L.Quantidade)
+                If Diferenca = 0 OrElse (Diferenca > 0) <> Entrada Then Continue For
+                Dim Registrado = Contexto.Set(Of Prod_Serv_Lote)().FirstOrDefault(Function(L) L.Ordem_Prod_Serv = Ordem_Produto AndAlso L.Lote = Texto)
+                If Registrado Is Nothing Then
+                    Registrado = Contexto.Set(Of Prod_Serv_Lote)().Add(New Prod_Serv_Lote With {.Ordem_Prod_Serv = Produto.Ordem, .Lote = Texto, .Quantidade = Diferenca,
+                                                                                            .Data_Fabricacao = Contado.Data_Fabricacao, .Data_Validade = Contado.Data_Validade})
+                    Contexto.SaveChanges()
+                End If
+                Lotes.Add(New View_Movimento_Prod_Serv_Lote With {.Ordem_Prod_Serv = Produto.Ordem, .Ordem_Prod_Serv_Lote = Registrado.Ordem, .Lote = Registrado.Lote,
+                                                                  .Quantidade_Itens = Math.Abs(Diferenca), .Estoque_Efetivado = Math.Abs(Diferenca),
+                                                                  .Data_Fabricacao = Registrado.Data_Fabricacao, .Data_Validade = Registrado.Data_Validade})
+            Next
+        ElseIf Produto.Tipo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Tipos_Prod_Serv.Serie)) Then
+            Dim Contadas = Contexto.Set(Of Contagem_Estoque_Itens_Series)().AsNoTracking().Where(Function(S) S.Ordem_Contagem_Estoque_Item = Ordem_Item).Select(Function(S) S.Serie).ToList().Select(Function(S) S.Trim())
+            Dim Em_Estoque = Contexto.Set(Of View_Prod_Serv_Series)().AsNoTracking().Where(Function(S) S.Ordem_Prod_Serv = Produto.Ordem AndAlso S.Ordem_Filial = Filial).Select(Function(S) S.Serie).ToList().Select(Function(S) S.Trim())
+            For Each Texto In If(Entrada, Contadas.Except(Em_Estoque, StringComparer.OrdinalIgnoreCase), Em_Estoque.Except(Contadas, StringComparer.OrdinalIgnoreCase)).ToList()
+                Dim Registrada = Contexto.Set(Of Prod_Serv_Serie)().FirstOrDefault(Function(S) S.Ordem_Prod_Serv = Ordem_Produto AndAlso S.Serie = Texto)
+                If Registrada Is Nothing Then
+                    Registrada = Contexto.Set(Of Prod_Serv_Serie)().Add(New Prod_Serv_Serie With {.Ordem_Prod_Serv = Produto.Ordem, .Serie = Texto})
+                    Contexto.SaveChanges()
+                End If
+                Registrada.Disponivel = Entrada
+                Series.Add(New View_Movimento_Prod_Serv_Serie With {.Ordem_Prod_Serv = Produto.Ordem, .Ordem_Prod_Serv_Serie = Registrada.Ordem, .Serie = Registrada.Serie,
+                                                                    .Quantidade_Itens = 1D, .Estoque_Efetivado = 1D})
+            Next
+        Else
+            Return Nothing
+        End If
+        Return Tuple.Create(Lotes, Series)
     End Function
 #End Region
 
