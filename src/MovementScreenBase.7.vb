@@ -66,6 +66,11 @@ Partial Public MustInherit Class MovementScreenBase
 #Region "Controlador "
 
     Public Async Sub Selecionar(Ordem As Integer) Implements ITela_Movimento.Selecionar
+        ' The movement of the key is read into the controller; its changed flag is cleared only when it was read.
+        Dim U1 As Resultado_Acao = Await _Controlador_Movimento.Seleciona_Linha(Ordem)
+        If U1.Resultado Then
+            _Controlador_Movimento.Movimento_Alterado = False
+        End If
 
         ' The open-outputs counter is refreshed only when an existing record is selected.
         If Not Me.Controlador_Movimento.Linha_Nova Then

@@ -809,4 +809,33 @@ Public Class Movimento_Saida_Testes
             End Sub)
     End Sub
 
+    ''' <summary>
+    ''' The sale screen on its blank movement, a change typed, reads the sale chosen in its search by its key (Seleciona_Linha,
+    ''' what the screen's Selecionar awaits): sale 1 (C1, P1 2 x 10,00, 20,00 in cash), then sale 2 (C2, P2 1 x 5,00, nothing
+    ''' paid), then sale 1 again, each with only its own customer, items and payment, unchanged, with a next item ready.
+    ''' </summary>
+    <Fact>
+    Public Sub Venda_Escolhida_Na_Busca_E_Lida_Com_Os_Seus_Itens_Cliente_E_Pagamento()
+        Dim Vendas = Function(Ordem As Integer) New Dictionary(Of String, IEnumerable) From {
+            {"Movimento", {New Movimento With {.Ordem = Ordem, .Sequencia = 100 + Ordem, .Ordem_Filial = 3, .Entrada_Saida = "S", .Ordem_Cli_For = 6 + Ordem}}},
+            {"View_Movimento_Prod_Serv", {New View_Movimento_Prod_Serv With {.Ordem = 10 + Ordem, .Ordem_Movimento = Ordem, .Numero_Linha = 1, .Codigo = "P" & Ordem, .Quantidade = 3D - Ordem, .Preco_Unitario = 15D - 5D * Ordem}}},
+            {"Cli_For", {New Cli_For With {.Ordem = 6 + Ordem, .Codigo = "C" & Ordem}}},
+            {"Financeiro_Formas_Recebimento_Pagamento_v2", If(Ordem = 1, {New Financeiro_Formas_Recebimento_Pagamento_v2 With {.Ordem = 4, .Ordem_Movimento = 1, .Dinheiro_Valor = 20D}}, {})}}
+        Dim Venda As Classe_Movimento_Saida_Tela_Saida = Nothing, Recebimento As Classe_Formas_Recebimento_Pagamento_v2 = Nothing
+        Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                 Venda = New Classe_Movimento_Saida_Tela_Saida(False)
+                                                 Recebimento = Venda.Controlador_Formas_Recebimento_Pagamento
+                                                 Venda.Nova_Linha()
+                                             End Sub)
+        For Each Ordem In {1, 2, 1}
+            Venda.Linha.Observacao = "digitada"
+            Consultas_Traduzidas_Testes.Servidor(Sub() Assert.True(Venda.Seleciona_Linha(Ordem).Result.Resultado), Vendas(Ordem))
+            Assert.Equal({CObj(Ordem), False, False, "C" & Ordem, If(Ordem = 1, 20D, 0D)},
+                         {Venda.Linha.Ordem, Venda.Linha_Nova, Venda.Movimento_Alterado, Venda.Controlador_Cli_For.Linha.Codigo, Recebimento.Linha.Dinheiro_Valor})
+            Dim Item = Assert.Single(Venda.Controlador_Itens.Lista_Sem_Excluidos)
+            Assert.Equal({"P" & Ordem, CStr(3D - Ordem), CStr(15D - 5D * Ordem)}, {Item.Linha_Banco_Dados.Codigo, CStr(Item.Quantidade), CStr(Item.Preco_Unitario)})
+            Assert.Equal(0, Venda.Controlador_Itens.Linha.Linha_Banco_Dados.Ordem)
+        Next
+    End Sub
+
 End Class
