@@ -289,6 +289,7 @@ Public Class UC_Movimento_Prod_Serv_Cabecalho_OS : Inherits UC_Movimento_Prod_Se
         ' filter control is of another type.
         CType(Tela_Busca.UserControl_Filtro, UC_ProdServ_Busca_Avancada_Filtro_Consulta_2).Tipo_Item.IsEnabled = False
 
+        _Localizando = True
         Tela_Busca.Abrir_Selecao(CType(Container_Raiz, Grid), CType(Container_Desabilitar, Grid), Me, Codigo, New Thickness(10, 20, 10, 20), Nothing, False, True, True, Pagina)
         ' Each call builds a new search screen, so each screen gets exactly one handler.
         AddHandler Tela_Busca.Terminou_Pesquisa, AddressOf OnPesquisaTerminou

@@ -100,6 +100,7 @@ Public Class UC_Movimento_Prod_Serv_Cabecalho_Transferencia
     Public Overrides Sub Exibir_Tela_Busca_ProdServ()
         Dim Tela_Busca As Tela_Busca_ProdServ_Avancada = Instanciar_Tela_Busca_ProdServ()
 
+        _Localizando = True
         Tela_Busca.Abrir_Selecao(Container_Raiz, Container_Desabilitar, Me, Busca_ProdServ.Text, New Thickness(10, 10, 10, 10), Nothing, False, True, True, 0)
 
         ' A new search screen is created on every call, so the handler is attached once per
@@ -301,6 +302,7 @@ Public Class UC_Movimento_Prod_Serv_Cabecalho_Transferencia
     End Sub
 
     Private Sub OnPesquisaAvancadaTerminou(Cancelado As Boolean, Entidade_Selecionada As Linha_Pesquisa_Avancada_Prod_Serv)
+        _Localizando = False
         If Cancelado Then Exit Sub
         If Entidade_Selecionada Is Nothing Then Exit Sub
         'Trata a pesquisa avançada
