@@ -205,10 +205,11 @@ Public Class UC_Contas_Bancarias_Geral
 
     End Sub
     Private Sub Gravou_Cadastro_Fornecedor(ByVal Linha_Cadastrada As Cli_For_Movimento)
-
+        ' The supplier just saved becomes the account's, as one picked in the supplier search.
+        _Pesquisa_Fornecedor_Terminou_Pesquisa(False, Linha_Cadastrada)
     End Sub
     Private Sub Apos_Fechar_Cadastro_Fornecedor()
-
+        Fornecedor_Busca.Focus()
     End Sub
 
 #End Region
