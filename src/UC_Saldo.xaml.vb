@@ -75,6 +75,8 @@ Partial Public Class UC_Saldo
     Public Async Sub Atualizar_Grid(ByVal Configuracoes_Funcionarios As Classe_Funcionarios_Configuracoes_Avisos)
         ' Configurar must have been called first. The check runs in debug builds only.
         System.Diagnostics.Debug.Assert(_Tela_Pai IsNot Nothing, "Variável Tela_Pai não foi Iniciada")
+
+        Await Controlador.Atualizar_Aviso()
     End Sub
 
     Public Sub Grava_Log(ByVal Descricao As String, ByVal Tipo As Tipo_Log, Optional ByVal Buscados As String = "")

@@ -128,7 +128,8 @@ Public Class Classe_Quadro_Avisos
                                          Aviso(C.CONTAS_A_RECEBER, Controlador_Aviso_Contas_Receber),
                                          Aviso(C.PASSOS_COBRANCAS_FATURA, Controlador_Aviso_Cobranca_Detalhes),
                                          Aviso(C.TITULOS_A_SEREM_RETIRADOS_PROTESTO, Controlador_Aviso_Retirar_Protesto),
-                                         Aviso(C.TITULOS_EM_PROTESTO_NAO_RECEBIDOS, Controlador_Aviso_Protestos_Nao_Recebidos)})
+                                         Aviso(C.TITULOS_EM_PROTESTO_NAO_RECEBIDOS, Controlador_Aviso_Protestos_Nao_Recebidos),
+                                         Aviso(C.SALDO_CAIXAS, Controlador_Saldo_Caixa_Relatorio)})
         Controlador_Aviso_Totais.Pesquisas_Terminadas(Controlador_Aviso_Cartoes_Nao_Recebidos.Lista, Controlador_Aviso_Cheques_Depositar.Lista,
                                                       Controlador_Aviso_Contas_Pagar.Lista, Controlador_Aviso_Contas_Receber.Lista)
     End Function

@@ -10,6 +10,7 @@ Imports S9_Utilitarios_Dados
 ''' </summary>
 Public Class Classe_Saldo_Caixa_Relatorio
     Inherits JaltaRio_Classe_Dados.BindableBase
+    Implements IClasse_Aviso
 
     Public Event Pesquisa_Concluida As JaltaRio_Classe_Dados.Pesquisa_ConcluidaEventHandler
 
@@ -38,6 +39,7 @@ Public Class Classe_Saldo_Caixa_Relatorio
                                           Return New Linha_Saldo_Caixa With {.Codigo = C.Codigo, .Nome = C.Nome, .Dinheiro = Saldo.Valor_Disponivel,
                                                                              .Cartoes = Saldo.Valor_Cartoes, .Cheques = Saldo.Valor_Cheques, .Vales = Saldo.Valor_Vales}
                                       End Function).ToList()
+            Envia_Propriedade_Alterada(NameOf(Linhas))
         Catch ex As Exception
             Erro = ex
         End Try
@@ -45,6 +47,17 @@ Public Class Classe_Saldo_Caixa_Relatorio
         RaiseEvent Pesquisa_Concluida(Me, Args)
         If Erro IsNot Nothing AndAlso Not Args.Handled Then Throw Erro
     End Sub
+
+    ''' <summary>The cash balances notice of the notices board: the balances read again (off the screen's thread), none outside the Corporate edition.</summary>
+    Public Function Atualizar_Aviso() As Task Implements IClasse_Aviso.Atualizar_Aviso
+        Return Task.Run(Sub() If Ambiente.Seguranca.Habilita_Corporate Then Pesquisar_Saldo_Caixas())
+    End Function
+
+    Public ReadOnly Property Quantidade_Aviso As Integer Implements IClasse_Aviso.Quantidade_Aviso
+        Get
+            Return Linhas.Count
+        End Get
+    End Property
 
     Public Function Modelo() As Modelo_Relatorio
         Dim Layout As New Modelo_Relatorio("Saldos dos Caixas")
