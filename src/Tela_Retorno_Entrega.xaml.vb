@@ -51,7 +51,13 @@ Partial Public Class Tela_Retorno_Entrega
   End Property
 
   Private Async Sub Inicia_Tela()
-
+    ' The transport's notes are read again with the checker paused, as after a confirmation, and
+    ' the checker starts on what was read. Controlador_Pesquisas_Concluidas hides the overlay.
+    Me._DChecker.Pausado = True
+    Me._Espera_Circular = New Espera_Circular With {.Focusable = False, .IsTabStop = False}
+    Exibir_Tela(Me._Espera_Circular, Me.Grid_Raiz, Me.Tela_Em_Si, True, 200, 0, True, Nothing, Nothing, False, Nothing)
+    Me._Controlador.Ordem_Transporte = Me._Controlador.Ordem_Transporte
+    Me._DChecker.Start()
   End Sub
 
   Private Function Encontra_Primeiro_Entregue_Para_Vazio() As Control

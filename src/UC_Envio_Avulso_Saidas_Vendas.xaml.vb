@@ -43,9 +43,9 @@ Public Class UC_Envio_Avulso_Saidas_Vendas
         End If
 
         Using Conexao As New S9_BD_Dados.Conexao
-            ' '1. Busca Movimento Selecionado
+            ' '1. Busca Movimento Selecionado (a date box left blank searches today)
             Dim Lista_Movimento = DAO_Movimentos.Buscar_Movimentos_V2(TM_Saida_Venda.TM_Saida_Venda, False,
-                                                                      Today, Today, , , True, , , Conexao)
+                                                                      If(Data_Inicio.ObterValorData, Today), If(Data_Fim.ObterValorData, Today), , , True, , , Conexao)
 
             ' '2. Define Itemssource
             DataGrid_Saidas.ItemsSource = Lista_Movimento

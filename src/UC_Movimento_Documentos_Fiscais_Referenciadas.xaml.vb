@@ -77,11 +77,10 @@ Partial Public Class UC_Movimento_Documentos_Fiscais_Referenciadas
     Private Async Sub Gravar(ByVal e As Valida_GravacaoEventArgs)
 
         ' Validação de campos obrigatórios (tranca na Thread principal a espera da resposta)
-        Dim ok = True
+        ' The last line is stored before Confirmou is raised; a refused line is shown as on Confirmar.
+        Dim ok = Gravar_Linha_Validada(AddressOf Me.Controlador.Controlador_Documentos_Fiscais_Referenciados.Gravar_Ultima_Linha, False)
 
         If ok Then
-            ' The last line is stored before Confirmou is raised.
-            Me.Controlador.Controlador_Documentos_Fiscais_Referenciados.Gravar_Ultima_Linha()
             RaiseEvent Confirmou()
         End If
 
@@ -479,19 +478,27 @@ Partial Public Class UC_Movimento_Documentos_Fiscais_Referenciadas
     End Sub
 
     Private Sub Button_Confirmar_Click() Handles Button_Confirmar.Click
+        Gravar_Linha_Validada(Sub() Controlador.Controlador_Documentos_Fiscais_Referenciados.Gravar_Linha(True), True)
+    End Sub
+
+    ''' <summary>
+    ''' Runs the save (Gravacao), and with Ocultar hides the screen after it; a refused line shows its
+    ''' message, with its box marked, and False is returned.
+    ''' </summary>
+    Private Function Gravar_Linha_Validada(Gravacao As Action, Ocultar As Boolean) As Boolean
         Dim msg As String = ""
         Dim Ctrl As Control = Button_Gravar
         Try
-            Controlador.Controlador_Documentos_Fiscais_Referenciados.Gravar_Linha(True)
+            Gravacao()
 
             ' Confirmou is raised only after the hide animation finishes.
-            Ocultar_Tela(Me, , , True,
+            If Ocultar Then Ocultar_Tela(Me, , , True,
                     Terminou:=Sub()
                                   RaiseEvent Confirmou()
                               End Sub)
             ' On success the method exits here, so the error dialog below is reached only through
             ' one of the catches.
-            Exit Sub
+            Return True
         Catch ex As Excecoes.Validacao.Campo_Obrigatorio_Branco
 
             ' These names must match the Nome_Campo strings thrown by the controller. An unmatched
@@ -563,8 +570,9 @@ Partial Public Class UC_Movimento_Documentos_Fiscais_Referenciadas
                                   msg,
                                   Tamanho:=S9_Funcoes.Tamanhos_Dialogo_Modal.Media,
                                   Retorno_Foco:=Ctrl)
+        Return False
 
-    End Sub
+    End Function
 
     Private Sub Button_Gravar_Valida_Gravacao(ByVal sender As Object, ByVal e As Valida_GravacaoEventArgs) Handles Button_Gravar.Valida_Gravacao
         Gravar(e)

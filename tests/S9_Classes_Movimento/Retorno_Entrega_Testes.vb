@@ -32,4 +32,17 @@ Public Class Retorno_Entrega_Testes
         Assert.Equal("Motivo", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Sem_Motivo.Altera_Para_Nao_Entregue({Nota})).Nome_Campo)
     End Sub
 
+    ''' <summary>The trip's sales read again (on opening and on Restaurar) come as stored, whatever was typed on them.</summary>
+    <Fact>
+    Public Sub Notas_Lidas_De_Novo_Voltam_Como_Gravadas()
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {{"View_Movimento_Entrega", {New View_Movimento_Entrega With {.Ordem = 5, .Ordem_Transporte = 7, .Sequencia = 101}}}}
+        Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                 Dim Retorno As New Classe_Transporte_Retorno_Entrega With {.Ordem_Transporte = 7, .Codigo_Motivo = "Ausente"}
+                                                 Retorno.Altera_Para_Nao_Entregue(Retorno.Lista_Entregue)
+                                                 Retorno.Ordem_Transporte = Retorno.Ordem_Transporte
+                                                 Assert.Empty(Retorno.Lista_Nao_Entregue)
+                                                 Assert.Null(Retorno.Lista_Entregue.Single().Entregue_Para)
+                                             End Sub, Linhas)
+    End Sub
+
 End Class

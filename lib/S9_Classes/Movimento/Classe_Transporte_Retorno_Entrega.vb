@@ -24,7 +24,7 @@ Public Class Classe_Transporte_Retorno_Entrega
         MyBase.New(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
     End Sub
 
-    ''' <summary>The trip returning; setting it reads its sales.</summary>
+    ''' <summary>The trip returning; setting it reads its sales as stored (set again, what was typed on them is dropped).</summary>
     Public Property Ordem_Transporte As Integer
         Get
             Return _Ordem_Transporte
@@ -34,6 +34,7 @@ Public Class Classe_Transporte_Retorno_Entrega
             Dim Erro As Exception = Nothing
             Try
                 Dim Ordem = value
+                Contexto_Lista = Nothing
                 _Notas = Contexto_Lista.Set(Of View_Movimento_Entrega)().Where(Function(E) E.Ordem_Transporte = Ordem AndAlso Not E.Entregue_Em.HasValue).
                             OrderBy(Function(E) E.Sequencia).ToList()
                 Atualiza()
