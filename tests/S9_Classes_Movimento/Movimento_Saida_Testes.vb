@@ -92,6 +92,60 @@ Public Class Movimento_Saida_Testes
         Assert.Equal({5, 900, 50}, {Lote.Ordem, Lote.Ordem_Movimento, Lote.Ordem_Movimento_Prod_Serv})
     End Sub
 
+    ''' <summary>
+    ''' Sale A of SER1 with S-1, effected, copied into a new sale: S-1 is sold (no longer available), so its item is refused
+    ''' with why; the same item of a quote (its stock not moved) keeps S-1, and so does the sale's item copied into an entry.
+    ''' </summary>
+    <Fact>
+    Public Sub Copia_De_Saida_Recusa_O_Item_Cuja_Serie_Nao_Esta_Em_Estoque()
+        Dim Item = Function(Efetivado As Decimal)
+                       Dim Origem As New Movimento_Item_Saida With {.Quantidade = 1D, .Preco_Unitario = 10D}
+                       Origem.Linha_Banco_Dados.Ordem_Prod_Serv = 5
+                       Origem.Linha_Banco_Dados.Estoque_Efetivado = Efetivado
+                       Origem.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Serie.Add(New View_Movimento_Prod_Serv_Serie With {.Serie = "S-1", .Ordem_Prod_Serv = 5, .Ordem_Prod_Serv_Serie = 8})
+                       Return Origem
+                   End Function
+        Dim Vendido = Item(1D)
+        Dim Copia As New Classe_Movimento_Saida_Tela_Saida(True), Devolucao As New Classe_Movimento_Entrada_Tela_Entrada(True)
+        Dim Erros As Dictionary(Of Movimento_Item, Exception) = Nothing
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Copia.Linha = New Movimento
+                Erros = Copia.Importar_Itens({Vendido, Item(0D)}, Nothing)
+                Devolucao.Linha = New Movimento
+                Assert.Empty(Devolucao.Importar_Itens({Vendido}, Nothing))
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Prod_Serv_Serie", {New Prod_Serv_Serie With {.Ordem = 8, .Ordem_Prod_Serv = 5, .Serie = "S-1", .Disponivel = False}}}})
+
+        Assert.Equal("A série S-1 não está disponível para este produto.", Assert.Single(Erros, Function(E) E.Key Is Vendido).Value.Message)
+        For Each Novo In {Assert.Single(Copia.Controlador_Itens.Lista_Sem_Excluidos), Assert.Single(Devolucao.Controlador_Itens.Lista_Sem_Excluidos)}
+            Assert.Equal("S-1", Assert.Single(Novo.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Serie).Serie)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Order 902, whose only item has quantity 0, and order 903 imported into a sale: 902's item is refused and, the sale
+    ''' written with its items, only 903 is kept as imported, so 902, once corrected, can still be imported.
+    ''' </summary>
+    <Fact>
+    Public Sub Ordem_De_Servico_Sem_Item_Importado_Nao_Conta_Como_Importada()
+        Dim Erros As New List(Of Integer)
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Venda As New Classe_Movimento_Saida_Tela_Saida
+                Venda.Nova_Linha()
+                For Each Pedida In {Tuple.Create(902, 0D), Tuple.Create(903, 1D)}
+                    Dim OS As New Classe_Saida_Tela_Ordem_Servico
+                    OS.Controlador_Movimento_Ordem_Servico.Linha = New Movimento_Ordem_Servico With {.Ordem = Pedida.Item1}
+                    OS.Controlador_Itens.Lista_Adiciona_Linha(New Movimento_Item_Saida With {.Quantidade = Pedida.Item2, .Preco_Unitario = 10D})
+                    Erros.Add(Venda.Importar_Itens_Ordem_Servico(OS).Count)
+                Next
+                Venda.Gravar()
+            End Sub)
+
+        Assert.Equal({1, 0}, Erros)
+        Assert.Equal(903, CInt(Assert.Single(Servidor.Comandos.Select(Function(C, I) If(C.StartsWith("INSERT [dbo].[Movimento_Ordem_Servico_Importada]("), Servidor.Valores(I), Nothing)).Where(Function(V) V IsNot Nothing))("Ordem_Movimento_Ordem_Servico")))
+    End Sub
+
     <Fact>
     Public Sub Estoque_Soma_Os_Itens_Do_Produto_E_Conta_O_Ja_Efetivado()
         Dim Item = Function(Ordem As Integer, Qtde As Decimal, Efetivado As Boolean)

@@ -1352,7 +1352,9 @@ Public MustInherit Class Classe_Movimento
     ''' Copies the items given (those not deleted) into the movement as new items, each validated as
     ''' one typed; an item refused stays out and is returned with the reason. A movement with no
     ''' customer (supplier) yet takes the one given (a row with its key Ordem). An item of a movement of another operation
-    ''' than this one's (its search row's) takes its CFOP and taxes as one typed (Copia_Item, Outra_Operacao).
+    ''' than this one's (its search row's) takes its CFOP and taxes as one typed (Copia_Item, Outra_Operacao). On an exit,
+    ''' an item whose movement moved its stock is refused when one of its serial numbers is no longer in stock, as one read
+    ''' (Classe_Movimento_Item_Serie.Localiza).
     ''' </summary>
     Public Function Importar_Itens(Itens As IEnumerable(Of Movimento_Item), Cli_For As Object, Optional Manter_Estoque_Efetivado As Boolean = False) As Dictionary(Of Movimento_Item, Exception)
         If Linha.Ordem_Cli_For = 0 AndAlso Cli_For IsNot Nothing AndAlso CInt(Cli_For.Ordem) <> 0 Then Inicia_Cli_For(CInt(Cli_For.Ordem))
@@ -1363,6 +1365,12 @@ Public MustInherit Class Classe_Movimento
             Dim Novo = Copia_Item(Origem, Manter_Estoque_Efetivado, Mesma_Operacao IsNot Nothing AndAlso Not Mesma_Operacao.Contains(Origem.Linha_Banco_Dados.Ordem_Movimento))
             Try
                 Controlador_Itens.Validar_Item(Novo)
+                If Entrada_Saida_Enum = Tipos_Operacao.Saida AndAlso Origem.Linha_Banco_Dados.Estoque_Efetivado <> 0 Then
+                    Dim Series = Novo.Controlador_Movimento_Item_Serie
+                    Dim Fora = Series.Lista_Utilizados.FirstOrDefault(Function(S) Not Series.Localiza(S.Serie, False))
+                    Series.Nova_Linha()
+                    If Fora IsNot Nothing Then Throw New Campo_Incorreto("Serie", "A série " & Fora.Serie & " não está disponível para este produto.")
+                End If
                 Controlador_Itens.Lista_Adiciona_Linha(Novo)
             Catch ex As Exception
                 Erros.Add(Origem, ex)

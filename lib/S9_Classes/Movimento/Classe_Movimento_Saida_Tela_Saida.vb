@@ -258,13 +258,14 @@ Public Class Classe_Movimento_Saida_Tela_Saida
 
     ''' <summary>
     ''' Imports the items of the service order (its products and services not deleted) into the sale,
-    ''' which takes its customer when it has none; the order is kept as imported into the sale when the
-    ''' sale is written. Returns the items refused, with why.
+    ''' which takes its customer when it has none; when at least one of its items came in, the order is kept as imported
+    ''' into the sale when the sale is written. Returns the items refused, with why.
     ''' </summary>
     Public Function Importar_Itens_Ordem_Servico(Controlador_OS As Classe_Saida_Tela_Ordem_Servico) As Dictionary(Of Movimento_Item, Exception)
-        Dim Erros = Importar_Itens(Controlador_OS.Controlador_Itens.Lista_Sem_Excluidos, Controlador_OS.Controlador_Cli_For.Linha)
+        Dim Itens = Controlador_OS.Controlador_Itens.Lista_Sem_Excluidos.ToList()
+        Dim Erros = Importar_Itens(Itens, Controlador_OS.Controlador_Cli_For.Linha)
         Dim OS = Controlador_OS.Controlador_Movimento_Ordem_Servico.Linha
-        If OS IsNot Nothing AndAlso OS.Ordem <> 0 AndAlso Not _OS_Importadas_Pendentes.Contains(OS.Ordem) Then _OS_Importadas_Pendentes.Add(OS.Ordem)
+        If Erros.Count < Itens.Count AndAlso OS IsNot Nothing AndAlso OS.Ordem <> 0 AndAlso Not _OS_Importadas_Pendentes.Contains(OS.Ordem) Then _OS_Importadas_Pendentes.Add(OS.Ordem)
         Return Erros
     End Function
 
