@@ -59,7 +59,16 @@ Partial Public Class UC_Contas_Receber_Lancamento_Cobranca_Info
                 ' Matches the clicked button's caption, so this text must equal the "Sim" caption
                 ' passed to the dialog.
                 If (e1.Texto_Clicado = "Sim") Then
-
+                    ' The account's steps are deleted and the search of the accounts in collection puts it back
+                    ' on the first step of its group; the tab then reads its steps again.
+                    Try
+                        Await Cobranca.Gera_Resumo_Contas_Selecionadas(Cobranca.Lista_Passos_Conta)
+                        Await Task.Run(Sub() Cobranca.Reinicia_Passos_Selecionados())
+                        Await Cobranca.Pesquisar_Contas_Em_Cobranca()
+                        Await Tela_Pai.Controlador.Carregar_Informacoes_Cobranca()
+                    Catch ex As Exception
+                        S9_Funcoes.Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Atenção", ex.Message, Tamanho:=Tamanhos_Dialogo_Modal.Pequeno, Botao_Fechar:=Atualizar_Passos_Cobranca)
+                    End Try
                 End If
 
             End Sub
@@ -77,7 +86,7 @@ Partial Public Class UC_Contas_Receber_Lancamento_Cobranca_Info
 
 
     Private Async Sub Carregar_Tela_Historico(Item As S9_Classe_Dados.View_Financeiro_Cobranca_Passos)
-
+        Editar_Historico_Cobranca_Click(Item)
     End Sub
 
     Private Sub B_Ajuda_Importa_Passos_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Ajuda_Importa_Passos.MouseUp

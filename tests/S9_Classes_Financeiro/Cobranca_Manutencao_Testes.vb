@@ -19,6 +19,36 @@ Public Class Cobranca_Manutencao_Testes
     End Sub
 
     ''' <summary>
+    ''' "Atualizar Passos" of the receivables' collection tab answered "Sim": the steps the tab read of the account are deleted
+    ''' and the search of the accounts in collection puts it back on the first step of its group; with no step read there
+    ''' is nothing to start again.
+    ''' </summary>
+    <Fact>
+    Public Sub Atualizar_Passos_Da_Conta_Recomeca_A_Cobranca_Pelo_Primeiro_Passo()
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {
+            {"View_Financeiro_Cobranca_Passos", {New View_Financeiro_Cobranca_Passos With {.Ordem = 1, .Ordem_Conta = 10, .Ordem_Grupo_Item = 5, .Concluido = True},
+                                                 New View_Financeiro_Cobranca_Passos With {.Ordem = 2, .Ordem_Conta = 10, .Ordem_Grupo_Item = 6}}},
+            {"Financeiro_Contas", {New Financeiro_Contas With {.Ordem = 10, .Ordem_Filial = 3, .Tipo = "1", .Data_Vencimento = Date.Today.AddDays(-20)}}},
+            {"Grupos_Passos_Cobranca", {New Grupos_Passos_Cobranca With {.Ordem = 1, .Ordem_Filial = 3, .Tipo = "1"}}},
+            {"Grupos_Passos_Cobranca_Itens", {New Grupos_Passos_Cobranca_Itens With {.Ordem = 5, .Ordem_Grupo = 1, .Sequencia = 1, .Dias_Atraso = 5}}}}
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Cobranca As New Classe_Cobranca_Manutencao
+                Cobranca.Ler_Itens_Passos_Cobranca_Conta(10, 3, "1").Wait()
+                Cobranca.Gera_Resumo_Contas_Selecionadas(Cobranca.Lista_Passos_Conta).Wait()
+                Cobranca.Reinicia_Passos_Selecionados()
+                Cobranca.Pesquisar_Contas_Em_Cobranca().Wait()
+            End Sub, Linhas)
+        Assert.Equal(2, Servidor.Comandos.FindAll(Function(C) C.StartsWith("DELETE [dbo].[View_Financeiro_Cobranca_Passos]")).Count)
+        Dim Novo = Servidor.Inserida("View_Financeiro_Cobranca_Passos")
+        Assert.Equal(New Object() {10, 5, False, Date.Today.AddDays(-15)}, {Novo("Ordem_Conta"), Novo("Ordem_Grupo_Item"), Novo("Concluido"), Novo("Data_Prevista")})
+
+        Dim Sem_Passos As New Classe_Cobranca_Manutencao
+        Sem_Passos.Gera_Resumo_Contas_Selecionadas(Sem_Passos.Lista_Passos_Conta).Wait()
+        Assert.Equal("Contas", Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco)(Sub() Sem_Passos.Reinicia_Passos_Selecionados()).Nome_Campo)
+    End Sub
+
+    ''' <summary>
     ''' The grouped collection search with a note number typed (where the screen binds it) reads only the steps of the accounts
     ''' made by the settlement of a movement with a note of that number.
     ''' </summary>
