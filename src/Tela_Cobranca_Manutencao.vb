@@ -215,8 +215,29 @@ Public Class Tela_Cobranca_Manutencao
 
 #Region "Eventos"
 
+    ''' <summary>
+    ''' Opens the origin of the account clicked by its Tela_Origem, as the pending collections search does. The button
+    ''' lives in a cell template: the enclosing DataRow's DataContext is the account row.
+    ''' </summary>
     Public Sub Origem_Click(Sender As Object, e As RoutedEventArgs)
-
+        Dim _Info As View_Financeiro_Cobranca_Passos = Arvore_Visual.Localiza_Visual_Parent(Of Xceed.Wpf.DataGrid.DataRow)(e.OriginalSource).DataContext
+        ' The accounts hold their origin by its code or by its name (the entry and the settlement write the name).
+        Dim Origem As Tela_De_Origem
+        Dim Tela_N As Integer = If([Enum].TryParse(_Info.Tela_Origem, Origem), Ler_Codigo(Origem), -1)
+        Dim _Tela As UIElement = Nothing
+        Select Case Tela_N
+            Case Ler_Codigo(Tela_De_Origem.Contas_A_Receber), Ler_Codigo(Tela_De_Origem.Contas_A_Pagar), Ler_Codigo(Tela_De_Origem.Novo_Pedido), Ler_Codigo(Tela_De_Origem.Atualizar_Pedido), Ler_Codigo(Tela_De_Origem.Serie_Contas_A_Pagar), Ler_Codigo(Tela_De_Origem.Serie_Contas_A_Receber)
+                _Tela = New Tela_Link_Financeiro_Contas(_Info.Ordem_Conta, True, False, False, False)
+            Case Ler_Codigo(Tela_De_Origem.Caixa)
+                _Tela = New Tela_Link_Caixa(_Info.Ordem_Conta, False)
+            Case Ler_Codigo(Tela_De_Origem.Extrato_Conta)
+                _Tela = New Tela_Link_Movimento(_Info.Ordem_Conta, True, True)
+            Case Ler_Codigo(Tela_De_Origem.Pre_Pedido), Ler_Codigo(Tela_De_Origem.Adiantamento)
+                _Tela = New Tela_Link_Credito_Cliente(_Info.Ordem_Conta, True, True)
+            Case Ler_Codigo(Tela_De_Origem.Transferencia_Entre_Filiais), Ler_Codigo(Tela_De_Origem.Contas_A_Receber_De_Contrato)
+                _Tela = New Tela_Link_Conta_Caderno(_Info.Ordem_Conta, True)
+        End Select
+        If _Tela IsNot Nothing Then Modulo_Animacoes.Exibir_Tela(_Tela, Me.Tela_Raiz, Me.Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
     End Sub
 
 

@@ -69,7 +69,10 @@ Public Class UC_Passo_Pular_Passo
     End Sub
 
     Private Async Sub Carregar_Tela()
-
+        ' The panel shows the skip detail of the collection screen it opens on: a blank history and the steps that follow.
+        DataContext = Controlador_Pular_Passo
+        Controlador_Pular_Passo.Limpar_Dados()
+        Await Controlador_Pular_Passo.Preencher_Passos_Cobranca()
     End Sub
 
     Private Sub B_Confirmar_Pular_Passo_Click() Handles B_Confirmar_Pular_Passo.Click
@@ -77,7 +80,15 @@ Public Class UC_Passo_Pular_Passo
     End Sub
 
     Private Async Sub Pular_Passo()
-
+        Try
+            Await Controlador_Pular_Passo.Pular()
+            Modulo_Animacoes.Ocultar_Tela(Me, 300, 0, True, Sub() RaiseEvent Sucesso(), False, Nothing)
+        Catch ex As S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco
+            Descricao_Historico.Mensagem_Erro = ex.Message
+            Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Tamanho:=Tamanhos_Dialogo_Modal.Pequeno, Botao_Fechar:=Descricao_Historico)
+        Catch ex As Exception
+            Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Tamanho:=Tamanhos_Dialogo_Modal.Pequeno, Botao_Fechar:=B_Confirmar_Pular_Passo)
+        End Try
     End Sub
 
     Private Sub B_Voltar_Pular_Passo_Click() Handles B_Voltar_Pular_Passo.Click
