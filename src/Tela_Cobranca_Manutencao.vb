@@ -221,9 +221,7 @@ Public Class Tela_Cobranca_Manutencao
     ''' </summary>
     Public Sub Origem_Click(Sender As Object, e As RoutedEventArgs)
         Dim _Info As View_Financeiro_Cobranca_Passos = Arvore_Visual.Localiza_Visual_Parent(Of Xceed.Wpf.DataGrid.DataRow)(e.OriginalSource).DataContext
-        ' The accounts hold their origin by its code or by its name (the entry and the settlement write the name).
-        Dim Origem As Tela_De_Origem
-        Dim Tela_N As Integer = If([Enum].TryParse(_Info.Tela_Origem, Origem), Ler_Codigo(Origem), -1)
+        Dim Tela_N As Integer = _Info.Tela_Origem
         Dim _Tela As UIElement = Nothing
         Select Case Tela_N
             Case Ler_Codigo(Tela_De_Origem.Contas_A_Receber), Ler_Codigo(Tela_De_Origem.Contas_A_Pagar), Ler_Codigo(Tela_De_Origem.Novo_Pedido), Ler_Codigo(Tela_De_Origem.Atualizar_Pedido), Ler_Codigo(Tela_De_Origem.Serie_Contas_A_Pagar), Ler_Codigo(Tela_De_Origem.Serie_Contas_A_Receber)

@@ -46,7 +46,7 @@ Public Class Conciliacao_Bancaria_Testes
     <Fact>
     Public Sub Linhas_Lancadas_Casam_Com_O_Seu_Extrato_E_Nao_Com_O_Seguinte()
         Dim Lancado = Function(Ordem As Integer, Data As Date, Valor As Decimal, Documento As String) New Nexx_Lanca_Bancario_Tela With {
-                          .Ordem = Ordem, .Data_Lancamento = Data, .Valor_Lancamento = Valor, .Numero_Documento = Documento, .Consolidado = True, .Lancado = True, .Tela_Origem = "Nexxera"}
+                          .Ordem = Ordem, .Data_Lancamento = Data, .Valor_Lancamento = Valor, .Numero_Documento = Documento, .Consolidado = True, .Lancado = True, .Tela_Origem = Classe_Financeiro_Contas_Filtros_v2.Codigo(S9_Ambiente.Enumerador.Financeiro.Tela_De_Origem.Nexxera)}
         Dim A = Classe_Nexxera.Ler_Linhas({Linha_E("02032026", "2000", "D"c, "TARIFA PACOTE", ""), Linha_E("04032026", "30000", "C"c, "DEPOSITO", "777")})
         Dim B = Classe_Nexxera.Ler_Linhas({Linha_E("09032026", "2000", "D"c, "TARIFA PACOTE", ""), Linha_E("12032026", "8000", "C"c, "PIX", "888")})
         Dim A_Lancar = Function(Gravados As IEnumerable(Of Nexx_Lanca_Bancario_Tela), Extrato As IEnumerable(Of Nexx_Lanc_Bancario)) _

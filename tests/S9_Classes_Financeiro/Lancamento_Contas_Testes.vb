@@ -66,9 +66,9 @@ Public Class Lancamento_Contas_Testes
     End Sub
 
     ''' <summary>
-    ''' The entry's Total follows the value, discount and interest typed, and the account is written with it and with the
-    ''' bank (341) and card administrator (9) typed, by their keys, which show their codes again when it is read; a blank
-    ''' plan is refused under the name the screen marks (Plano 3).
+    ''' The entry's Total follows the value, discount and interest typed, and the account is written with it, with its
+    ''' origin's code (as the "Origem" buttons read it) and with the bank (341) and card administrator (9) typed, by their
+    ''' keys, which show their codes again when it is read; a blank plan is refused under the name the screen marks (Plano 3).
     ''' </summary>
     <Fact>
     Public Sub Valor_Digitado_Da_O_Total_Gravado_E_Plano_Em_Branco_Marca_O_Plano_3()
@@ -96,7 +96,8 @@ Public Class Lancamento_Contas_Testes
                 Assert.Equal({"341", "9"}, {Lida.Detalhe_Banco.Valor_Chave, Lida.Detalhe_Cartao.Valor_Chave})
             End Sub, Cadastros)
         Dim Gravada = Servidor.Inserida("Financeiro_Contas")
-        Assert.Equal({CObj(244D), 2, 4}, {Gravada("Valor_Total"), Gravada("Ordem_Banco"), Gravada("Ordem_Administradora_Cartao")})
+        Assert.Equal({CObj(244D), 2, 4, Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_De_Origem.Contas_A_Pagar)},
+                     {Gravada("Valor_Total"), Gravada("Ordem_Banco"), Gravada("Ordem_Administradora_Cartao"), Gravada("Tela_Origem")})
     End Sub
 
     ''' <summary>

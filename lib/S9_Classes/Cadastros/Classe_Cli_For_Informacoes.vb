@@ -211,7 +211,7 @@ Public Class Classe_Cli_For_Informacoes
 
     ''' <summary>
     ''' Reads into the account book (Controlador_Conta_Caderno) the row's receivables of its account book (Tela_Origem
-    ''' Conta_Caderno, kept by its code or its name) of the branch chosen there (none: every branch): all of them
+    ''' Conta_Caderno, kept by its code) of the branch chosen there (none: every branch): all of them
     ''' (Tipo_Contas 0), those not received (1) or those to receive (2), by due date.
     ''' </summary>
     Public Sub Pesquisar_Conta_Caderno(Tipo_Contas As Integer)
@@ -219,11 +219,11 @@ Public Class Classe_Cli_For_Informacoes
         Dim Cli_For = Ordem_Cli_For
         Dim Filial = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Controlador.Detalhe_Filial)
         Dim Receber = Classe_Financeiro_Contas_Filtros_v2.Codigo(Pagar_Receber.Receber)
-        Dim Origens = {Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_De_Origem.Conta_Caderno), Tela_De_Origem.Conta_Caderno.ToString()}
+        Dim Caderno = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_De_Origem.Conta_Caderno)
         Dim Recebida = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Efetivada)
         Dim Aberta = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
         Dim Consulta = Controlador.Contexto_Lista.Set(Of Financeiro_Contas)().
-            Where(Function(C) C.Ordem_Cli_For = Cli_For AndAlso C.Pagar_Receber = Receber AndAlso Origens.Contains(C.Tela_Origem) AndAlso (Filial = 0 OrElse C.Ordem_Filial = Filial))
+            Where(Function(C) C.Ordem_Cli_For = Cli_For AndAlso C.Pagar_Receber = Receber AndAlso C.Tela_Origem = Caderno AndAlso (Filial = 0 OrElse C.Ordem_Filial = Filial))
         If Tipo_Contas = 1 Then Consulta = Consulta.Where(Function(C) C.Situacao <> Recebida)
         If Tipo_Contas = 2 Then Consulta = Consulta.Where(Function(C) C.Situacao = Aberta)
         Controlador.Executa_Pesquisa(Consulta.OrderBy(Function(C) C.Data_Vencimento).ThenBy(Function(C) C.Ordem), 1)

@@ -80,7 +80,7 @@ Public Class Classe_Documentos_Relatorio
         Try
             Dim Tipo = Classe_Financeiro_Contas_Filtros_v2.Codigo(If(Tipo_Relatorio = Tipo_Relatorios_Documentos.Extrato_Fornecedor, Pagar_Receber.Pagar, Pagar_Receber.Receber))
             Dim Aberto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
-            Dim Caderno = Tela_De_Origem.Conta_Caderno.ToString()
+            Dim Caderno = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_De_Origem.Conta_Caderno)
             Dim Somente_Caderno = Tipo_Relatorio = Tipo_Relatorios_Documentos.Conta_Cliente
             Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
                 If Tipo_Relatorio = Tipo_Relatorios_Documentos.Recibo_Transferencia Then

@@ -185,7 +185,7 @@ Public Class Classe_Caixa_Movimento_v2
             Dim Efetivada = Codigo(Situacao_Conta.Efetivada)
             For Each Conta In Contas
                 Conta.Situacao = Efetivada
-                Conta.Tela_Origem = Tela_De_Origem.Caixa_Movimentacao.ToString()
+                Conta.Tela_Origem = Codigo(Tela_De_Origem.Caixa_Movimentacao)
                 Conta.Ordem_Filial = Ordem_Filial
                 Conta.Ordem_Caixa = Ordem_Caixa
                 Conta.Data_Emissao = If(Conta.Data_Emissao, Data.Date)
@@ -226,7 +226,7 @@ Public Class Classe_Caixa_Movimento_v2
             Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)().Add(New Financeiro_Contas_Bancarias_Lancamentos With {
                 .Ordem_Conta_Bancaria = Conta, .Ordem_Filial = Ordem_Filial, .Data_Emissao = Data.Date, .Data_Gravacao = Data, .Valor = Valor,
                 .Descricao = If(String.IsNullOrWhiteSpace(Descricao), "Movimentação do caixa", Descricao),
-                .Credito_Debito = Codigo(If(Sinal(Acao) < 0, Credito_Debito.Credito, Credito_Debito.Debito)), .Tela_Origem = Tela_De_Origem.Caixa_Movimentacao.ToString()})
+                .Credito_Debito = Codigo(If(Sinal(Acao) < 0, Credito_Debito.Credito, Credito_Debito.Debito)), .Tela_Origem = Codigo(Tela_De_Origem.Caixa_Movimentacao)})
         End Sub
 
         Public Overrides Sub Limpar_Valores()
@@ -341,7 +341,7 @@ Public Class Classe_Caixa_Movimento_v2
                     .Valor_Total = Forma.Valor, .Valor_Taxa = Forma.Valor_Taxa, .Cheque_Numero = Forma.Cheque_Numero, .Cheque_Chave_Unica = Forma.Cheque_Chave_Unica,
                     .Ordem_Banco = Forma.Ordem_Banco, .Cartao_Numero = Forma.Cartao_Numero, .Ordem_Administradora_Cartao = Forma.Ordem_Administradora_Cartao,
                     .Codigo_Administradoras_Cartao = Contexto.Set(Of Administradoras_Cartao)().Where(Function(A) A.Ordem = Administradora).Select(Function(A) A.Codigo).FirstOrDefault(),
-                    .Ordem_Conta_Bancaria = Forma.Ordem_Conta_Bancaria, .Tela_Origem = Tela_De_Origem.Caixa_Movimentacao.ToString()})
+                    .Ordem_Conta_Bancaria = Forma.Ordem_Conta_Bancaria, .Tela_Origem = Codigo(Tela_De_Origem.Caixa_Movimentacao)})
             Next
             Contexto.Set(Of Financeiro_Contas)().AddRange(Adicionadas)
             Dim Ordens = Parcelas_Remover.Select(Function(P) P.Ordem).ToList()
@@ -361,7 +361,7 @@ Public Class Classe_Caixa_Movimento_v2
             Dim Lancamento As New Financeiro_Contas_Bancarias_Lancamentos With {
                 .Ordem_Conta_Bancaria = Ordem_Conta_Bancaria, .Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Cheque.Ordem_Cli_For, .Data_Emissao = Data.Date,
                 .Data_Gravacao = Data, .Numero_Documento = Cheque.Cheque_Numero, .Cheque_Numero = Cheque.Cheque_Numero, .Descricao = If(String.IsNullOrWhiteSpace(Descricao), "Depósito de cheque", Descricao),
-                .Valor = Cheque.Valor_Total, .Credito_Debito = Codigo(Credito_Debito.Credito), .Tela_Origem = Tela_De_Origem.Caixa_Movimentacao.ToString()}
+                .Valor = Cheque.Valor_Total, .Credito_Debito = Codigo(Credito_Debito.Credito), .Tela_Origem = Codigo(Tela_De_Origem.Caixa_Movimentacao)}
             Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)().Add(Lancamento)
             Contexto.SaveChanges()
             Cheque.Ordem_Conta_Bancaria = Ordem_Conta_Bancaria

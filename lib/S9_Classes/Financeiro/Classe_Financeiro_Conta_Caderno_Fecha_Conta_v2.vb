@@ -271,7 +271,7 @@ Public Class Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2
                 Lancamentos_Bancarios.Add(New Financeiro_Contas_Bancarias_Lancamentos With {
                     .Ordem_Conta_Bancaria = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Conta_Bancaria), .Ordem_Filial = Cliente.First().Ordem_Filial,
                     .Ordem_Cli_For = Cliente.Key, .Data_Emissao = Data, .Data_Gravacao = Date.Now, .Descricao = Descricao, .Valor = Valor,
-                    .Credito_Debito = Classe_Financeiro_Contas_Filtros_v2.Codigo(Credito_Debito.Credito), .Tela_Origem = Tela_De_Origem.Conta_Caderno.ToString()})
+                    .Credito_Debito = Classe_Financeiro_Contas_Filtros_v2.Codigo(Credito_Debito.Credito), .Tela_Origem = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_De_Origem.Conta_Caderno)})
             End If
             For Each Lancamento In Cliente
                 Lancamento.Valor_Pago = Lancamento.Valor_Base

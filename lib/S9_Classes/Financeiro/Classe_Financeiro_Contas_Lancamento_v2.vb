@@ -86,7 +86,7 @@ Public Class Classe_Financeiro_Contas_Lancamento_v2
     Private Sub Preencher_Nova(Conta As Financeiro_Contas)
         Conta.Pagar_Receber = Codigo_Pagar_Receber
         Conta.Situacao = Codigo(Situacao_Conta.Em_Aberto)
-        Conta.Tela_Origem = Tela_Origem.ToString()
+        Conta.Tela_Origem = Codigo(Tela_Origem)
         Conta.Data_Emissao = Date.Today
         If Ambiente.Filial_Atual.Instancia IsNot Nothing Then Conta.Ordem_Filial = CInt(Ambiente.Filial_Atual.Instancia.Ordem)
     End Sub

@@ -109,7 +109,7 @@ Public Class Classe_Financeiro_Contas_Manutencao_Desconto_Custodia_v2
             .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto), .Descricao = If(Descricao_Historico, Descricao_Tarifa),
             .Ordem_Cli_For = Fornecedor, .Ordem_Conta_Bancaria = Conta_Bancaria, .Ordem_Plano_Contas3 = Ordem(Detalhe_Plano_Contas3_Conta_Pagar),
             .Ordem_Filial = Enviadas(0).Ordem_Filial, .Data_Emissao = Data, .Data_Vencimento = Data,
-            .Valor_Base = Valor_Taxa_Reais, .Valor_Total = Valor_Taxa_Reais, .Tela_Origem = Tela_Origem.ToString()}
+            .Valor_Base = Valor_Taxa_Reais, .Valor_Total = Valor_Taxa_Reais, .Tela_Origem = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_Origem)}
     End Function
 
 End Class

@@ -57,11 +57,11 @@ Public Class Classe_Financeiro_Contas_Manutencao_Devolucoes_Depositados_v2
                             .Descricao = Descricao, .Ordem_Cli_For = Cheque.Ordem_Cli_For, .Ordem_Filial = Cheque.Ordem_Filial, .Ordem_Caixa = Caixa,
                             .Ordem_Plano_Contas3 = Plano, .Ordem_Financeiro_Relacao = Cheque.Ordem, .Cheque_Numero = Cheque.Cheque_Numero,
                             .Data_Emissao = Data, .Data_Vencimento = Data, .Valor_Base = Cheque.Valor_Total, .Valor_Juros = Juros(I), .Valor_Taxa = Taxas(I),
-                            .Valor_Total = Cheque.Valor_Total + Juros(I) + Taxas(I), .Tela_Origem = Tela_Origem.ToString()})
+                            .Valor_Total = Cheque.Valor_Total + Juros(I) + Taxas(I), .Tela_Origem = Codigo(Tela_Origem)})
                         Contexto.Set(Of Financeiro_Contas_Bancarias_Lancamentos)().Add(New Financeiro_Contas_Bancarias_Lancamentos With {
                             .Ordem_Conta_Bancaria = Conta_Bancaria, .Ordem_Filial = Cheque.Ordem_Filial, .Ordem_Cli_For = Cheque.Ordem_Cli_For,
                             .Data_Emissao = Data, .Data_Gravacao = Date.Now, .Numero_Documento = Cheque.Cheque_Numero, .Cheque_Numero = Cheque.Cheque_Numero, .Descricao = Descricao,
-                            .Valor = Cheque.Valor_Total, .Credito_Debito = Codigo(Credito_Debito.Debito), .Tela_Origem = Tela_Origem.ToString()})
+                            .Valor = Cheque.Valor_Total, .Credito_Debito = Codigo(Credito_Debito.Debito), .Tela_Origem = Codigo(Tela_Origem)})
                         Devolveu = True
                     Next
                     If Devolveu Then Contexto.SaveChanges()

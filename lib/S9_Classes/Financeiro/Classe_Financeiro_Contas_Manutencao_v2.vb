@@ -137,7 +137,7 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
                             .Ordem_Cli_For = Conta.Ordem_Cli_For, .Ordem_Filial = Conta.Ordem_Filial, .Ordem_Plano_Contas3 = Conta.Ordem_Plano_Contas3,
                             .Ordem_Centro_Custo = Conta.Ordem_Centro_Custo, .Ordem_Pai = Conta.Ordem_Pai, .Ordem_Financeiro_Relacao = Conta.Ordem,
                             .Data_Emissao = Data, .Data_Vencimento = If(Conta.Data_Vencimento, Data), .Valor_Base = Info.Valor_Restante,
-                            .Valor_Total = Info.Valor_Restante, .Situacao = Aberto, .Tela_Origem = Tela_Origem.ToString()})
+                            .Valor_Total = Info.Valor_Restante, .Situacao = Aberto, .Tela_Origem = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_Origem)})
                         Contas.Add(Restantes.Last())
                     End If
                     Recebeu = True
@@ -297,7 +297,7 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
         If Conta = 0 Then Throw New Campo_Obrigatorio_Branco("Conta Bancária")
         Return New Financeiro_Contas_Bancarias_Lancamentos With {
             .Ordem_Conta_Bancaria = Conta, .Ordem_Filial = Ordem_Filial, .Ordem_Cli_For = Ordem_Cli_For, .Data_Emissao = Data, .Data_Gravacao = Date.Now,
-            .Descricao = Descricao, .Valor = Formas.Linha.Conta_Bancaria_Valor, .Tela_Origem = Tela_Origem.ToString(),
+            .Descricao = Descricao, .Valor = Formas.Linha.Conta_Bancaria_Valor, .Tela_Origem = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_Origem),
             .Credito_Debito = Classe_Financeiro_Contas_Filtros_v2.Codigo(If(Formas.Tipo_Recebimento_Pagamento = Pagar_Receber.Pagar, Credito_Debito.Debito, Credito_Debito.Credito))}
     End Function
 

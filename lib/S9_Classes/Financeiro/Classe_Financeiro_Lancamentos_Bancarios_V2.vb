@@ -33,7 +33,7 @@ Public Class Classe_Financeiro_Lancamentos_Bancarios_V2
         Dim Sai = If(Acao = Credito_Debito.Sem_Sinal, Linha.Valor < 0, Acao = Credito_Debito.Debito OrElse Acao = Credito_Debito.Sair_Caixa)
         Linha.Valor = Math.Abs(Linha.Valor)
         Linha.Credito_Debito = Classe_Financeiro_Contas_Filtros_v2.Codigo(If(Sai, Credito_Debito.Debito, Credito_Debito.Credito))
-        Linha.Tela_Origem = _Tela_Origem.ToString()
+        Linha.Tela_Origem = Classe_Financeiro_Contas_Filtros_v2.Codigo(_Tela_Origem)
         If Not Linha.Data_Gravacao.HasValue Then Linha.Data_Gravacao = Date.Today
 
         If Linha.Gera_Conta_Nao_Identificada AndAlso Not Sai Then

@@ -149,7 +149,7 @@ Public Class Classe_Financeiro_Recibos
 
     Private Sub Iniciar_Recibo(Recibo As Recibos)
         Recibo.Data_Recibo = Date.Today
-        Recibo.Tela_Origem = Tela_Origem.ToString()
+        Recibo.Tela_Origem = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_Origem)
         If Ambiente.Filial_Atual.Instancia IsNot Nothing Then
             Recibo.Ordem_Filial = CInt(Ambiente.Filial_Atual.Instancia.Ordem)
             Recibo.Cidade = CStr(If(Ambiente.Filial_Atual.Instancia.Cidade, ""))

@@ -32,7 +32,7 @@ Public Class Classe_Financeiro_TreeView
         End Set
     End Property
 
-    ''' <summary>The node of an account (its origin read from the screen name it keeps, Tela_Origem).</summary>
+    ''' <summary>The node of an account (its origin read from the code it keeps, Tela_Origem).</summary>
     Public Shared Function Da_Conta(Conta As Financeiro_Contas) As Classe_Financeiro_TreeView
         Dim Origem As Tela_De_Origem
         [Enum].TryParse(If(Conta.Tela_Origem, ""), Origem)

@@ -95,7 +95,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_Conta_Paga_Cartao
             .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Efetivada), .Descricao = If(String.IsNullOrWhiteSpace(Numero_Documento), Descricao, Descricao & " - Doc. " & Numero_Documento),
             .Ordem_Cli_For = Ordem_De(Detalhe_Cli_For), .Ordem_Plano_Contas3 = Ordem_De(Detalhe_Plano_Contas3), .Ordem_Filial = Ordem_Filial,
             .Ordem_Caixa = Ordem_Caixa, .Data_Emissao = Data, .Data_Vencimento = Data, .Data_Pagamento = Data, .Valor_Base = Valor, .Valor_Total = Valor,
-            .Valor_Total_Cobrado = Valor, .Valor_Pago = Valor, .Tela_Origem = Tela_Origem.ToString()}
+            .Valor_Total_Cobrado = Valor, .Valor_Pago = Valor, .Tela_Origem = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_Origem)}
     End Function
 
 End Class

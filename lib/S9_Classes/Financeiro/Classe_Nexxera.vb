@@ -101,7 +101,7 @@ Public Class Classe_Nexxera
         For Each Linha In Linhas
             Dim Documento = If(Linha.Numero_Documento, "").Trim()
             Dim Par = Resultado.Where(Function(G) Not Casados.Contains(G) AndAlso G.Valor_Lancamento = Linha.Valor AndAlso
-                                                 If(G.Consolidado AndAlso G.Tela_Origem = Tela_De_Origem.Nexxera.ToString(), If(G.Numero_Documento, "").Trim() = Documento AndAlso (Documento <> "" OrElse G.Data_Lancamento.GetValueOrDefault() >= Ultima_Data),
+                                                 If(G.Consolidado AndAlso G.Tela_Origem = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_De_Origem.Nexxera), If(G.Numero_Documento, "").Trim() = Documento AndAlso (Documento <> "" OrElse G.Data_Lancamento.GetValueOrDefault() >= Ultima_Data),
                                                     Documento = "" OrElse String.IsNullOrWhiteSpace(G.Numero_Documento) OrElse G.Numero_Documento.Trim() = Documento)).
                 OrderBy(Function(G) G.Consolidado).FirstOrDefault()
             If Par IsNot Nothing Then
