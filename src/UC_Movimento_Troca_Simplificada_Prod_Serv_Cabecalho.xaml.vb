@@ -206,6 +206,8 @@ Public Class UC_Movimento_Troca_Simplificada_Prod_Serv_Cabecalho
         ' Purpose is set to return before the document screen opens, so the screen works on a
         ' return movement.
         Me.Controlador_Movimento.Linha.Finalidade = Ex_Enumeradores.Ler_Codigo(Enumerador.Movimento.Finalidade_NFe.NF_Devolucao)
+        ' Each product given back is filed by the document typed for it: the screen opens on a blank one.
+        Me.Controlador_Movimento.Controlador_Documentos_Fiscais_Referenciados.Nova_Linha()
 
         Dim Tela_Movimento As New UC_Movimento_Documentos_Fiscais_Referenciadas(Me.Controlador_Movimento,
                                                                                 Me.Container_Raiz,

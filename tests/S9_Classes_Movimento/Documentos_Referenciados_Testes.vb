@@ -30,4 +30,20 @@ Public Class Documentos_Referenciados_Testes
         Assert.Equal(Nota.Chave_Acesso, Documento.Chave_Acesso)
     End Sub
 
+    ''' <summary>The document typed for a movement not written yet (the exchange's return) is checked and kept as typed, not written.</summary>
+    <Fact>
+    Public Sub Documento_De_Movimento_Nao_Gravado_Fica_Como_Digitado()
+        Dim Chave = New String("3"c, 44)
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                                Dim Documentos As New Classe_Movimento_Documentos_Fiscais_Referenciados
+                                                                Documentos.Nova_Linha()
+                                                                Documentos.Linha.Tipo_Nota = "NFe"
+                                                                Assert.Equal("Chave NF-e", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Documentos.Gravar_Linha(True)).Nome_Campo)
+                                                                Documentos.Linha.Chave_Acesso = Chave
+                                                                Documentos.Gravar_Linha(True)
+                                                                Assert.Equal(Chave, Documentos.Linha.Chave_Acesso)
+                                                            End Sub)
+        Assert.DoesNotContain(Servidor.Comandos, Function(C) C.StartsWith("INSERT"))
+    End Sub
+
 End Class

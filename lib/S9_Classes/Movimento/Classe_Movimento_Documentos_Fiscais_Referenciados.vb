@@ -100,6 +100,8 @@ Public Class Classe_Movimento_Documentos_Fiscais_Referenciados
         Linha.Ordem_Movimento = _Ordem_Movimento
         Linha.Ordem_Fornecedor = CInt(Val(If(Detalhe_Fornecedor.Valor_Salvar, 0)))
         If Validar_Dados Then Validar(Linha)
+        ' A movement not written yet (the exchange's return being typed) keeps the document typed: its items are filed by it.
+        If _Ordem_Movimento = 0 Then Exit Sub
         MyBase.Gravar_Linha()
         Pesquisar_Movimento()
         Nova_Linha()
