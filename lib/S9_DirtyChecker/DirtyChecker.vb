@@ -294,6 +294,8 @@ Public Class DirtyChecker
             Atual = If(TypeOf Atual Is Visual, VisualTreeHelper.GetParent(Atual), LogicalTreeHelper.GetParent(Atual))
         End While
         If Atual IsNot Nothing AndAlso _Memoria.Contem(Atual) Then Recebeu(Atual)
+        ' A box typed in a list's row changes no value of the list itself: like a grid's edited cell, it makes the screen dirty.
+        If TypeOf Atual Is ListBox AndAlso TypeOf e.OriginalSource Is TextBoxBase AndAlso DirectCast(e.OriginalSource, UIElement).IsKeyboardFocused AndAlso Not Pausado AndAlso Ativo Then _Forcado = True : Definir(True)
     End Sub
 
     Private Sub Recebeu(Campo As DependencyObject)
