@@ -1258,6 +1258,8 @@ Public Class Tela_Movimento_Entrada
                         ' Inicia_Rotina_Checkout_Movimento and after saving the invoice data.
                         Me._DChecker_Dados_Nota_Terceiro.Pausado = True
                         Me.Selecionar(Entidade_Selecionada.Ordem)
+                        ' The movement is read by now: what it shows becomes the saved values, and the note's data can be changed and written.
+                        Me._DChecker_Dados_Nota_Terceiro.Start()
 
                     End If
 

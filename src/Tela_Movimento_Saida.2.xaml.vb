@@ -267,6 +267,8 @@ Partial Public Class Tela_Movimento_Saida
                 ' note fields from the database is not tracked as a user change.
                 _DChecker_Dados_Nota_Consumidor.Pausado = True
                 Selecionar(Entidade_Selecionada.Ordem)
+                ' The movement is read by now: what it shows becomes the saved values, and the note's data can be changed and written.
+                _DChecker_Dados_Nota_Consumidor.Start()
 
             End If
 
