@@ -123,8 +123,9 @@ Public Class Movimento_Saida_Testes
     End Sub
 
     ''' <summary>
-    ''' Order 902, whose only item has quantity 0, and order 903 imported into a sale: 902's item is refused and, the sale
-    ''' written with its items, only 903 is kept as imported, so 902, once corrected, can still be imported.
+    ''' Order 904 imported into a sale left for a new one, then order 902, whose only item has quantity 0, and order 903: 902's
+    ''' item is refused and, the new sale written with its items, only 903 is kept as imported, so 902, once corrected, and 904
+    ''' can still be imported.
     ''' </summary>
     <Fact>
     Public Sub Ordem_De_Servico_Sem_Item_Importado_Nao_Conta_Como_Importada()
@@ -133,16 +134,17 @@ Public Class Movimento_Saida_Testes
             Sub()
                 Dim Venda As New Classe_Movimento_Saida_Tela_Saida
                 Venda.Nova_Linha()
-                For Each Pedida In {Tuple.Create(902, 0D), Tuple.Create(903, 1D)}
+                For Each Pedida In {Tuple.Create(904, 1D), Tuple.Create(902, 0D), Tuple.Create(903, 1D)}
                     Dim OS As New Classe_Saida_Tela_Ordem_Servico
                     OS.Controlador_Movimento_Ordem_Servico.Linha = New Movimento_Ordem_Servico With {.Ordem = Pedida.Item1}
                     OS.Controlador_Itens.Lista_Adiciona_Linha(New Movimento_Item_Saida With {.Quantidade = Pedida.Item2, .Preco_Unitario = 10D})
                     Erros.Add(Venda.Importar_Itens_Ordem_Servico(OS).Count)
+                    If Pedida.Item1 = 904 Then Venda.Nova_Linha()
                 Next
                 Venda.Gravar()
             End Sub)
 
-        Assert.Equal({1, 0}, Erros)
+        Assert.Equal({0, 1, 0}, Erros)
         Assert.Equal(903, CInt(Assert.Single(Servidor.Comandos.Select(Function(C, I) If(C.StartsWith("INSERT [dbo].[Movimento_Ordem_Servico_Importada]("), Servidor.Valores(I), Nothing)).Where(Function(V) V IsNot Nothing))("Ordem_Movimento_Ordem_Servico")))
     End Sub
 

@@ -155,11 +155,12 @@ Public Class Classe_Movimento_Saida_Tela_Saida
         Return Gravar
     End Function
 
-    ''' <summary>A new sale starts with no exchange: the returns of the sale before stay with it.</summary>
+    ''' <summary>A new sale starts with no exchange nor service order imported: the returns and orders of the sale before stay with it.</summary>
     Public Overrides Sub Nova_Linha()
         MyBase.Nova_Linha()
         _Controladores_Entrada.Clear()
         _Itens_Devolvidos.Clear()
+        _OS_Importadas_Pendentes.Clear()
         Calcular_Valor_Produtos_Trocados()
         Envia_Propriedade_Alterada("Lista_Prod_Serv_Devolvidos")
     End Sub
