@@ -159,9 +159,9 @@ Public Class Hub_ProdServ_Testes
     End Sub
 
     ''' <summary>
-    ''' LOT1 with 10 in lot L-77, counted 7 in L-77, and SER1 with S-1 and S-2 in stock, counted S-1: the adjustment's exit
-    ''' takes 3 of L-77 and the serial number S-2 (no longer available), so the lots and serial numbers in stock follow the
-    ''' product's stock.
+    ''' LOT1 with 10 in lot L-77, counted 7 in L-77, and SER1 with S-1 and S-2 in stock, counted S-1 (as many as it had when
+    ''' the count started, S-2 came in since): the adjustment's exit takes 3 of L-77 and the serial number S-2 (no longer
+    ''' available), so the lots and serial numbers in stock follow the product's stock.
     ''' </summary>
     <Fact>
     Public Sub Acerto_Da_Contagem_Move_Os_Lotes_E_As_Series_Contados()
@@ -174,7 +174,7 @@ Public Class Hub_ProdServ_Testes
             End Sub, New Dictionary(Of String, IEnumerable) From {
                 {"Contagem_Estoque", {New Contagem_Estoque With {.Ordem = 5, .Ordem_Filial = 3, .Situacao = Iniciada}}},
                 {"Contagem_Estoque_Itens", {New Contagem_Estoque_Itens With {.Ordem = 11, .Ordem_Prod_Serv = 1, .Qtde_Existente = 10, .Qtde_Digitada = 7},
-                                            New Contagem_Estoque_Itens With {.Ordem = 12, .Ordem_Prod_Serv = 2, .Qtde_Existente = 2, .Qtde_Digitada = 1}}},
+                                            New Contagem_Estoque_Itens With {.Ordem = 12, .Ordem_Prod_Serv = 2, .Qtde_Existente = 1, .Qtde_Digitada = 1}}},
                 {"Prod_Serv", {New Prod_Serv With {.Ordem = 1, .Tipo = "L"}, New Prod_Serv With {.Ordem = 2, .Tipo = "S"}}},
                 {"Contagem_Estoque_Itens_Lotes", {New Contagem_Estoque_Itens_Lotes With {.Ordem_Contagem_Estoque_Item = 11, .Lote = "L-77", .Quantidade = 7}}},
                 {"View_Prod_Serv_Lotes", {New View_Prod_Serv_Lotes With {.Ordem = 40, .Ordem_Prod_Serv = 1, .Ordem_Filial = 3, .Lote = "L-77", .Quantidade = 10}}},

@@ -321,10 +321,13 @@ Public Class Classe_Contagem_Estoque
         Return Task.Run(Sub()
                             Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
                                 Dim Ordem = Contagem.Ordem
-                                Dim Acertar = Itens_A_Acertar(Contexto.Set(Of Contagem_Estoque_Itens)().Where(Function(I) I.Ordem_Contagem_Estoque = Ordem).ToList())
-                                Dim Ordens = Acertar.Select(Function(I) I.Ordem_Prod_Serv).ToList()
+                                Dim Digitados = Contexto.Set(Of Contagem_Estoque_Itens)().Where(Function(I) I.Ordem_Contagem_Estoque = Ordem).ToList().Where(Function(I) I.Qtde_Digitada.HasValue).ToList()
+                                Dim Ordens = Digitados.Select(Function(I) I.Ordem_Prod_Serv).ToList()
                                 Dim Produtos = Contexto.Set(Of Prod_Serv)().AsNoTracking().Where(Function(P) Ordens.Contains(P.Ordem)).ToList()
+                                ' A lot or serial product's item counted as many as it had may still have found or missed lots or serial numbers.
+                                Dim Acertar = Itens_A_Acertar(Digitados).Union(Digitados.Where(Function(I) I.Corrigir.GetValueOrDefault(True) AndAlso Produtos.Any(Function(P) P.Ordem = I.Ordem_Prod_Serv AndAlso {"L", "S"}.Contains(P.Tipo)))).ToList()
                                 Dim Lotes_Series = {True, False}.ToDictionary(Function(Entrada) Entrada, Function(Entrada) Acertar.ToDictionary(Function(I) I, Function(I) Lotes_Series_Do_Acerto(Contexto, I, Produtos.First(Function(P) P.Ordem = I.Ordem_Prod_Serv), Contagem.Ordem_Filial, Entrada)))
+                                Acertar.RemoveAll(Function(I) Lotes_Series.Values.All(Function(D) D(I) IsNot Nothing AndAlso D(I).Item1.Count + D(I).Item2.Count = 0))
                                 For Each Entrada In {True, False}
                                     Dim Do_Lote_Serie = Lotes_Series(Entrada)
                                     Dim Quantidades = Acertar.ToDictionary(Function(I) I, Function(I) If(Do_Lote_Serie(I) IsNot Nothing, Do_Lote_Serie(I).Item1.Sum(Function(L) L.Quantidade_Itens) + Do_Lote_Serie(I).Item2.Count,
