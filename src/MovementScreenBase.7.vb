@@ -70,6 +70,8 @@ Partial Public MustInherit Class MovementScreenBase
         Dim U1 As Resultado_Acao = Await _Controlador_Movimento.Seleciona_Linha(Ordem)
         If U1.Resultado Then
             _Controlador_Movimento.Movimento_Alterado = False
+            ' The effect tabs show the state of the movement read, as when it is opened by its number (Editar).
+            Atualiza_Status_Aba_Estoque_Efetivado()
         End If
 
         ' The open-outputs counter is refreshed only when an existing record is selected.
