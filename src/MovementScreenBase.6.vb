@@ -595,6 +595,9 @@ Partial Public MustInherit Class MovementScreenBase
 
         End If
 
+        ' The entry's freight panel binds the controller it was given (Configurar): from now on, the copy's.
+        If Not _UC_Frete_Entrada Is Nothing Then _UC_Frete_Entrada.Configurar(Me)
+
         _Detalhe_Resumo.DataContext = _Controlador_Movimento
         _Detalhe_Cliente.DataContext = _Controlador_Movimento
         ' The product/service detail is unbound, since no item of the copied document is selected.
