@@ -86,4 +86,25 @@ Public Class Troca_Simplificada_Movimento_Testes
         Assert.Equal(20D, Venda.Controlador_Formas_Recebimento_Pagamento.Valor_Produtos_Trocados)
     End Sub
 
+    ''' <summary>
+    ''' A return of the exchange written twice, as the sale writes it: the document its items were filed under (note 555) is
+    ''' written with it once, under its key.
+    ''' </summary>
+    <Fact>
+    Public Sub Devolucao_Gravada_Leva_O_Documento_Dos_Seus_Itens()
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Devolucao As New Classe_Entrada_Tela_Troca_Simplificada(S9_Classe_Dados.S9DbContext.Conexao)
+                Devolucao.Controlador_Documentos_Fiscais_Referenciados.Nova_Linha()
+                Devolucao.Controlador_Documentos_Fiscais_Referenciados.Linha.Tipo_Nota = "NF"
+                Devolucao.Controlador_Documentos_Fiscais_Referenciados.Linha.Numero_Documento = 555
+                Devolucao.Controlador_Itens.Lista_Adiciona_Linha(Item(1D, 10D, 0D))
+                Devolucao.Gravar()
+                Devolucao.Gravar()
+            End Sub)
+        Dim Documento = Servidor.Inserida("View_Movimento_Documentos_Fiscais_Referenciados_V103")
+        Assert.Equal({CStr(Servidor.Inserida("Movimento")("Ordem")), "555"}, {CStr(Documento("Ordem_Movimento")), CStr(Documento("Numero_Documento"))})
+        Assert.Single(Servidor.Comandos, Function(C) C.StartsWith("INSERT [dbo].[View_Movimento_Documentos_Fiscais_Referenciados_V103]"))
+    End Sub
+
 End Class

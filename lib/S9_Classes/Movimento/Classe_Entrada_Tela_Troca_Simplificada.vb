@@ -19,6 +19,12 @@ Public Class Classe_Entrada_Tela_Troca_Simplificada
     ''' <summary>The return was confirmed with the sale (it is not offered again as a pending one).</summary>
     Public Property Confirmado As Boolean
 
+    ''' <summary>Writes, with the return, the fiscal document its items were filed under in the exchange (its referenced document).</summary>
+    Protected Overrides Sub Gravar_Documentos_Fiscais()
+        MyBase.Gravar_Documentos_Fiscais()
+        Controlador_Documentos_Fiscais_Referenciados.Gravar_Documento_Digitado(Linha.Ordem)
+    End Sub
+
     Public Overrides Function Entrada_Geraada_Atraves_Troca_Simplificada() As Boolean
         Return True
     End Function

@@ -107,6 +107,17 @@ Public Class Classe_Movimento_Documentos_Fiscais_Referenciados
         Nova_Linha()
     End Sub
 
+    ''' <summary>
+    ''' Writes, under the movement just written, the document kept as typed while it had no key (the exchange's return, whose
+    ''' items were filed by it); it stays the one shown, so the return is written with it once.
+    ''' </summary>
+    Public Sub Gravar_Documento_Digitado(Ordem_Movimento As Integer)
+        If _Ordem_Movimento <> 0 OrElse Ordem_Movimento = 0 OrElse Vazio(Linha) Then Exit Sub
+        _Ordem_Movimento = Ordem_Movimento
+        Linha.Ordem_Movimento = Ordem_Movimento
+        MyBase.Gravar_Linha()
+    End Sub
+
     ''' <summary>Writes the document being typed when the screen is confirmed with one filled in.</summary>
     Public Sub Gravar_Ultima_Linha()
         If Linha Is Nothing OrElse (Linha_Nova AndAlso Vazio(Linha)) Then Exit Sub
