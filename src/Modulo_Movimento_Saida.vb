@@ -220,7 +220,7 @@ Public Module Modulo_Movimento_Saida
         ' Stock panels are chosen by the first matching rule: a technical-parts operation follows
         ' its VEF status, then a defined expedition status, then a delivery-confirmed outgoing
         ' delivery with no transport order, and only otherwise the plain posted or reversed flags.
-        If Controlador_Movimento.Linha.Tipo_Operacao = CStr(Ler_Codigo(Enumerador.Operacao_Saida.Peça_Técnica)) Then
+        If Controlador_Movimento.Linha.Tipo_Operacao = Ler_Codigo(Enumerador.Operacao_Saida.Peça_Técnica) Then
             Select Case Controlador_Movimento.Linha.Situacao_VEF
                 Case Ler_Codigo(Enumerador.Movimento.Situacao_VEF.Aberto)
                     Animar_Aba(Tela, "Exibir_Aba_VEF_Aberto", Conteudo_Estoque_Efetivado)

@@ -147,20 +147,20 @@ Partial Public MustInherit Class MovementScreenBase
             ' Consigned sales, purchases and their returns can never be deleted here. The
             ' operation code stored on the row is compared with the code Ler_Codigo reads from the
             ' enum.
-            If Controlador_Movimento.Linha.Tipo_Operacao = CStr(Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Saida.Venda_Consignado)) Then
+            If Controlador_Movimento.Linha.Tipo_Operacao = Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Saida.Venda_Consignado) Then
                 Exibir_Dialogo("Atenção", "Não é possível apagar uma operação de 'Venda de Produtos Consignados'.", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
                 Exit Sub
             End If
-            If Controlador_Movimento.Linha.Tipo_Operacao = CStr(Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Saida.Devolucao_Consignado)) Then
+            If Controlador_Movimento.Linha.Tipo_Operacao = Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Saida.Devolucao_Consignado) Then
                 Exibir_Dialogo("Atenção", "Não é possível apagar uma operação de 'Devolução de Produtos Consignados'.", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
                 Exit Sub
             End If
         Else
-            If Controlador_Movimento.Linha.Tipo_Operacao = CStr(Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Entrada.Compra_Consignado)) Then
+            If Controlador_Movimento.Linha.Tipo_Operacao = Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Entrada.Compra_Consignado) Then
                 Exibir_Dialogo("Atenção", "Não é possível apagar uma operação de 'Compra de Produtos Consignados'.", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
                 Exit Sub
             End If
-            If Controlador_Movimento.Linha.Tipo_Operacao = CStr(Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Entrada.Devolucao_Consignado)) Then
+            If Controlador_Movimento.Linha.Tipo_Operacao = Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Entrada.Devolucao_Consignado) Then
                 Exibir_Dialogo("Atenção", "Não é possível apagar uma operação de 'Devolução de Produtos Consignados'.", Retorna_Objeto_Foco_Aba_Atual, False, Nothing)
                 Exit Sub
             End If

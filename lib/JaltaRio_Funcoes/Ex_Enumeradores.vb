@@ -4,17 +4,21 @@ Imports System.Runtime.CompilerServices
 ''' <summary>
 ''' Reads the code, name and extra value that EnumeradorAttribute gives each enum member, finds a
 ''' member by its code or name, and lists an enum for a combo. A member without the attribute has its
-''' number as code and its identifier (underscores as spaces) as name.
+''' number as code (in the type the enum's own attribute gives as its code: the operation kinds' are text)
+''' and its identifier (underscores as spaces) as name.
 ''' </summary>
 Public Module Ex_Enumeradores
 
     Private Function Atributo(Valor As [Enum]) As Object
         If Valor Is Nothing Then Return Nothing
-        Dim Campo As FieldInfo = Valor.GetType().GetField(Valor.ToString(), BindingFlags.Public Or BindingFlags.Static)
-        If Campo Is Nothing Then Return Nothing
+        Return Atributo(Valor.GetType().GetField(Valor.ToString(), BindingFlags.Public Or BindingFlags.Static))
+    End Function
+
+    Private Function Atributo(Membro As MemberInfo) As Object
+        If Membro Is Nothing Then Return Nothing
         ' Any attribute named EnumeradorAttribute counts, so enums of libraries below this one can
         ' carry their own.
-        For Each A As Object In Campo.GetCustomAttributes(True)
+        For Each A As Object In Membro.GetCustomAttributes(True)
             If A.GetType().Name = "EnumeradorAttribute" Then Return A
         Next
         Return Nothing
@@ -35,6 +39,8 @@ Public Module Ex_Enumeradores
             Dim C = Propriedade(A, "Codigo")
             If C IsNot Nothing Then Return C
         End If
+        Dim Tipo = TryCast(Propriedade(Atributo(Valor?.GetType()), "Codigo"), Type)
+        If Tipo IsNot Nothing Then Return Convert.ChangeType(Convert.ToInt32(Valor), Tipo)
         Return Convert.ToInt32(Valor)
     End Function
 

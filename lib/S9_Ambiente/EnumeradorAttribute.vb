@@ -1,9 +1,10 @@
 ''' <summary>
 ''' Gives an enum member of this library the code stored for it (Codigo), the text shown for it
-''' (Nome) and an optional extra value (Adicional). JaltaRio_Funcoes' Ex_Enumeradores reads any
+''' (Nome) and an optional extra value (Adicional); on an enum, the type of the codes its members without
+''' one take from their numbers (Codigo). JaltaRio_Funcoes' Ex_Enumeradores reads any
 ''' attribute of this name; Friend so that `Enumerador(...)` stays unambiguous for the screens.
 ''' </summary>
-<AttributeUsage(AttributeTargets.Field, AllowMultiple:=False)>
+<AttributeUsage(AttributeTargets.Field Or AttributeTargets.Enum, AllowMultiple:=False)>
 Friend Class EnumeradorAttribute
     Inherits Attribute
 

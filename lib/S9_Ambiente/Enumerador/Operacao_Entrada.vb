@@ -3,6 +3,8 @@ Namespace Enumerador
     ' The screens name some kinds in more than one way; every name of a kind carries its code (the names
     ' after the first are at the end). Where the first name's number is also that of an exit kind a check
     ' compares without the direction, the kind takes another of its names'.
+    ' The codes are text as Operacoes.Tipo keeps them: a kind without one has its number as text ("9").
+    <Enumerador(GetType(String))>
     Public Enum Operacao_Entrada
         <Enumerador("DEV")> Devolucao_de_Mercadoria_de_Cliente
         Pedido_de_Compra
