@@ -685,6 +685,37 @@ Public Class NFe_Testes
         Assert.Equal(Origem, Ide.Elements().Last().Element(N + "refNFe").Value)
     End Sub
 
+    ''' <summary>
+    ''' A sale whose referenced documents were typed (an NF-e by its key, twice, and a paper note 01 of F1, in RJ): its NF-e
+    ''' refers to each once, the paper note by its issuer's state and CNPJ, month of issue, model, series and number.
+    ''' </summary>
+    <Fact>
+    Public Sub Nota_Refere_Os_Documentos_Referenciados_Do_Movimento()
+        Dim Chave = New String("3"c, 44)
+        Dim Linhas = Cadastros_Venda()
+        Linhas("Filiais_Certificados") = {New Filiais_Certificados With {.Ordem_Filial = 3, .Nome = "Loja Teste", .Impressao_Digital = Certificado_Teste().Thumbprint}}
+        Dim Servidor As Sem_Servidor = Nothing
+        Com_Certificado_Instalado(
+            Sub() Servidor = Consultas_Traduzidas_Testes.Servidor(
+                Sub()
+                    Dim Venda = Venda_A_C1()
+                    Digitar(Venda, 0, Linhas)
+                    Venda.Gravar()
+                    Linhas("Prod_Serv") = Produtos
+                    Linhas("Cli_For") = {New Cli_For With {.Ordem = 5, .Estado = "SP"}, New Cli_For With {.Ordem = 7, .Estado = "RJ", .CNPJ = "11.222.333/0001-81"}}
+                    Linhas("View_Movimento_Documentos_Fiscais_Referenciados_V103") = {
+                        New View_Movimento_Documentos_Fiscais_Referenciados_V103 With {.Ordem = 1, .Tipo_Nota = "NFe", .Chave_Acesso = Chave},
+                        New View_Movimento_Documentos_Fiscais_Referenciados_V103 With {.Ordem = 2, .Tipo_Nota = "NFe", .Chave_Acesso = Chave},
+                        New View_Movimento_Documentos_Fiscais_Referenciados_V103 With {.Ordem = 3, .Tipo_Nota = "NF", .Modelo = "01", .Serie = "2", .Numero_Documento = 1231,
+                                                                                      .Data_Emissao = #11/10/2026#, .Ordem_Fornecedor = 7}}
+                    Venda.Controlador_Movimento_NFe.Gerar_NFe_Movimento(S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe)
+                End Sub, Linhas))
+        Dim N As XNamespace = Namespace_NFe
+        Dim XML = XDocument.Parse(CStr(Servidor.Inserida("View_Movimento_Resumo_NFe")("XML_NFe")))
+        Assert.Equal({"refNFe " & Chave, "refNF 33/2611/11222333000181/01/2/1231"},
+                     XML.Descendants(N + "NFref").Elements().Select(Function(R) R.Name.LocalName & " " & If(R.HasElements, String.Join("/", R.Elements().Select(Function(E) E.Value)), R.Value)))
+    End Sub
+
     <Fact>
     Public Sub Nota_E_Assinada_Com_O_Certificado()
         Dim Nota As New View_Movimento_Resumo_NFe With {.Modelo = "55", .Serie = "1", .Numero = 16, .Tipo_Movimento = "S", .Data_Emissao = New Date(2024, 5, 2)}

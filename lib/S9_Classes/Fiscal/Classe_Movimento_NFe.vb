@@ -10,6 +10,7 @@ Imports S9_Ambiente.Enumerador.Movimento
 Imports S9_Ambiente.Enumerador.Movimento.NFe
 Imports S9_Classe_Dados
 Imports S9_Utilitarios_Dados
+Imports S9_Classes.Classe_Movimento_Documentos_Fiscais_Referenciados
 
 ''' <summary>
 ''' The NF-e and NFC-e of the movements (table View_Movimento_Resumo_NFe: one row per note, with its access key, its
@@ -592,7 +593,8 @@ Public Class Classe_Movimento_NFe
             Dim Dados_Da_Nota As New Dados_Nota With {
                 .Emitente = Emitente, .Municipio_Emitente = Municipio(Emitente.Ordem_Cidade), .Municipio_Destinatario = Municipio(Ordens_Cidades(1)),
                 .Saida = If(Modelo_Nota = "65", Nothing, Dados_Hora_Saida_NFe.Data_Hora()), .Contingencia = Classe_NFe_Contingencia.Contingencia_Atual(Identificacao),
-                .Pagamentos = Pagamentos_Movimento(Contexto, Ordem_Movimento), .Movimento = Movimento.Linha}
+                .Pagamentos = Pagamentos_Movimento(Contexto, Ordem_Movimento), .Movimento = Movimento.Linha,
+                .Referenciados = Documentos_Referenciados(Contexto, Ordem_Movimento)}
             With Nota
                 .Sequencia = Movimento.Linha.Sequencia
                 .Tipo_Movimento = If(Entrada, "E", "S")
@@ -643,6 +645,17 @@ Public Class Classe_Movimento_NFe
                 .Classe_Imposto = Classes.FirstOrDefault(Function(O) O.Ordem_Classe_Imposto = Ordem_Classe AndAlso Classe_Classe_Imposto_Operacao.Lista_Estados(O.Estados).Contains(Estado))}
         Next
         Return Dados
+    End Function
+
+    ''' <summary>
+    ''' The documents the movement references (typed on its referenced-documents screen), in their order, each with the
+    ''' issuer of a paper or producer's note (its Cli_For, else Nothing).
+    ''' </summary>
+    Friend Shared Function Documentos_Referenciados(Contexto As S9DbContext, Ordem_Movimento As Integer) As List(Of KeyValuePair(Of View_Movimento_Documentos_Fiscais_Referenciados_V103, Cli_For))
+        Dim Documentos = Contexto.Set(Of View_Movimento_Documentos_Fiscais_Referenciados_V103)().AsNoTracking().Where(Function(D) D.Ordem_Movimento = Ordem_Movimento).OrderBy(Function(D) D.Ordem).ToList()
+        Dim Ordens = Documentos.Select(Function(D) D.Ordem_Fornecedor).Distinct().ToList()
+        Dim Emitentes = Contexto.Set(Of Cli_For)().AsNoTracking().Where(Function(C) Ordens.Contains(C.Ordem)).ToList()
+        Return Documentos.Select(Function(D) New KeyValuePair(Of View_Movimento_Documentos_Fiscais_Referenciados_V103, Cli_For)(D, Emitentes.FirstOrDefault(Function(C) C.Ordem = D.Ordem_Fornecedor))).ToList()
     End Function
 
     ''' <summary>
@@ -907,8 +920,8 @@ Public Class Classe_Movimento_NFe
     ''' <summary>
     ''' What the note takes beyond its items: the issuer's branch (address, phone, tax regime CRT, NFC-e token and its
     ''' identifier), the IBGE codes of the issuer's and the recipient's cities, the date and time of exit, the
-    ''' contingency in force, the payments (form of the note, tPag, and value) and the movement, whose discount on the total
-    ''' falls on the items (Descontos_Itens).
+    ''' contingency in force, the payments (form of the note, tPag, and value), the movement, whose discount on the total
+    ''' falls on the items (Descontos_Itens), and the documents it references with their issuers (Documentos_Referenciados).
     ''' </summary>
     Public Class Dados_Nota
         Public Property Emitente As New Filiais
@@ -918,6 +931,7 @@ Public Class Classe_Movimento_NFe
         Public Property Contingencia As NFe_Contingencia
         Public Property Pagamentos As New List(Of KeyValuePair(Of String, Decimal))
         Public Property Movimento As New Movimento
+        Public Property Referenciados As New List(Of KeyValuePair(Of View_Movimento_Documentos_Fiscais_Referenciados_V103, Cli_For))
     End Class
 
     ''' <summary>The taxes of the items summed into the note's totals (ICMSTot).</summary>
@@ -929,7 +943,7 @@ Public Class Classe_Movimento_NFe
     ''' Builds the XML of a note (layout 4.00, not signed): ide with the access key (written into Nota.Chave_Acesso),
     ''' the exit's date, the destination (inside the state, interstate, abroad), the issuer's city, the program's
     ''' version, the contingency's start and reason, its finality, the final consumer (the NFC-e's, a recipient who is no
-    ''' taxpayer) and, when it refers to another note, that note's key (NFref); the issuer with its address, IE (digits)
+    ''' taxpayer) and the notes it refers to (NFref: a note's key, the documents of Dados); the issuer with its address, IE (digits)
     ''' and tax regime; the recipient (CPF or CNPJ) with its address and its ICMS standing (Fisica_Juridica_Tipo; a
     ''' taxpayer's IE, kept as its RG); one det per item (its own CFOP, else CFOP; value = quantity x unit price, its
     ''' freight, discount and accessory expenses; NCM, required, and unit of Dados_Itens; the tax groups of the item's
@@ -1031,6 +1045,33 @@ Public Class Classe_Movimento_NFe
             Ide.Add(New XElement(N + "dhCont", Data_Hora(Dados.Contingencia.Data)), New XElement(N + "xJust", Dados.Contingencia.Justificativa))
         End If
         If Not String.IsNullOrEmpty(Chave_Referenciada) Then Ide.Add(New XElement(N + "NFref", New XElement(N + "refNFe", Chave_Referenciada)))
+        ' The documents typed as referenced, a key once: an NF-e or NFC-e (refNFe) or a CT-e (refCTe) by its key; a paper note
+        ' (refNF) or a producer's (refNFP) by its issuer's state, CNPJ (a producer's CPF and IE), month of issue, model, series
+        ' and number; a coupon (refECF) by its model, printer and counter (COO).
+        Dim Chaves_Referenciadas As New List(Of String) From {Chave_Referenciada}
+        For Each Referenciado In Dados.Referenciados
+            Dim Referencia = Referenciado.Key, Emitente_Ref = If(Referenciado.Value, New Cli_For)
+            Dim Chave_Documento As String = If(Referencia.Chave_Acesso, "").Trim()
+            Dim Ref As XElement
+            Select Case Referencia.Tipo_Nota
+                Case Tipo_NFe, Tipo_CTe
+                    If Chaves_Referenciadas.Contains(Chave_Documento) Then Continue For
+                    Chaves_Referenciadas.Add(Chave_Documento)
+                    Ref = New XElement(N + If(Referencia.Tipo_Nota = Tipo_CTe, "refCTe", "refNFe"), Chave_Documento)
+                Case Tipo_ECF
+                    Ref = New XElement(N + "refECF", New XElement(N + "mod", Referencia.Modelo), New XElement(N + "nECF", Referencia.Ordem_ECF), New XElement(N + "nCOO", Referencia.Sequencial_ECF))
+                Case Else
+                    Dim Produtor As Boolean = Referencia.Tipo_Nota = Tipo_NF_Produtor
+                    Dim CNPJ_Ref As String = Digitos(Emitente_Ref.CNPJ)
+                    Ref = New XElement(N + If(Produtor, "refNFP", "refNF"), New XElement(N + "cUF", Codigo_UF(Emitente_Ref.Estado)),
+                                       New XElement(N + "AAMM", Referencia.Data_Emissao.GetValueOrDefault().ToString("yyMM", Cultura)),
+                                       If(Produtor AndAlso CNPJ_Ref = "", New XElement(N + "CPF", Digitos(Emitente_Ref.CPF)), New XElement(N + "CNPJ", CNPJ_Ref)),
+                                       If(Produtor, New XElement(N + "IE", If(Digitos(Emitente_Ref.RG) = "", "ISENTO", Digitos(Emitente_Ref.RG))), Nothing),
+                                       New XElement(N + "mod", CInt(Val(Referencia.Modelo)).ToString("00")), New XElement(N + "serie", CInt(Val(Referencia.Serie))),
+                                       New XElement(N + "nNF", Referencia.Numero_Documento))
+            End Select
+            Ide.Add(New XElement(N + "NFref", Ref))
+        Next
 
         ' enderEmit / enderDest: street, number, complement, district, city (IBGE code and name), state, postcode, country, phone.
         Dim Endereco = Function(Nome As String, Rua As String, Numero As String, Complemento As String, Bairro As String, Municipio As String,
