@@ -682,12 +682,13 @@ Public Class NFe_Testes
         Dim N As XNamespace = Namespace_NFe
         Dim Ide = XML.Descendants(N + "ide").First()
         Assert.Equal("2", Ide.Element(N + "finNFe").Value)
-        Assert.Equal(Origem, Ide.Elements().Last().Element(N + "refNFe").Value)
+        Assert.Equal(Origem, Ide.Element(N + "cMunFG").ElementsAfterSelf().First().Element(N + "refNFe").Value)
     End Sub
 
     ''' <summary>
     ''' A sale whose referenced documents were typed (an NF-e by its key, twice, and a paper note 01 of F1, in RJ): its NF-e
-    ''' refers to each once, the paper note by its issuer's state and CNPJ, month of issue, model, series and number.
+    ''' refers to each once, in the order typed, right after cMunFG as layout 4.00 takes them, the paper note by its issuer's
+    ''' state and CNPJ, month of issue, model, series and number.
     ''' </summary>
     <Fact>
     Public Sub Nota_Refere_Os_Documentos_Referenciados_Do_Movimento()
@@ -714,6 +715,8 @@ Public Class NFe_Testes
         Dim XML = XDocument.Parse(CStr(Servidor.Inserida("View_Movimento_Resumo_NFe")("XML_NFe")))
         Assert.Equal({"refNFe " & Chave, "refNF 33/2611/11222333000181/01/2/1231"},
                      XML.Descendants(N + "NFref").Elements().Select(Function(R) R.Name.LocalName & " " & If(R.HasElements, String.Join("/", R.Elements().Select(Function(E) E.Value)), R.Value)))
+        Assert.Equal({"cMunFG", "NFref", "NFref", "tpImp", "tpEmis", "cDV", "tpAmb", "finNFe", "indFinal", "indPres", "procEmi", "verProc"},
+                     XML.Descendants(N + "ide").Single().Elements().Select(Function(E) E.Name.LocalName).SkipWhile(Function(Nome) Nome <> "cMunFG"))
     End Sub
 
     <Fact>

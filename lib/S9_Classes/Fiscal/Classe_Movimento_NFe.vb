@@ -1032,6 +1032,7 @@ Public Class Classe_Movimento_NFe
             New XElement(N + "tpNF", If(Nota.Tipo_Movimento = "E", "0", "1")),
             New XElement(N + "idDest", Destino),
             New XElement(N + "cMunFG", Dados.Municipio_Emitente),
+            If(String.IsNullOrEmpty(Chave_Referenciada), Nothing, New XElement(N + "NFref", New XElement(N + "refNFe", Chave_Referenciada))),
             New XElement(N + "tpImp", If(NFCe, "4", "1")),
             New XElement(N + "tpEmis", CInt(Tipo_Emissao)),
             New XElement(N + "cDV", Chave.Substring(43)),
@@ -1044,10 +1045,9 @@ Public Class Classe_Movimento_NFe
         If Tipo_Emissao <> NFe_Tipo_Emissao.Normal AndAlso Dados.Contingencia IsNot Nothing Then
             Ide.Add(New XElement(N + "dhCont", Data_Hora(Dados.Contingencia.Data)), New XElement(N + "xJust", Dados.Contingencia.Justificativa))
         End If
-        If Not String.IsNullOrEmpty(Chave_Referenciada) Then Ide.Add(New XElement(N + "NFref", New XElement(N + "refNFe", Chave_Referenciada)))
         ' The documents typed as referenced, a key once: an NF-e or NFC-e (refNFe) or a CT-e (refCTe) by its key; a paper note
         ' (refNF) or a producer's (refNFP) by its issuer's state, CNPJ (a producer's CPF and IE), month of issue, model, series
-        ' and number; a coupon (refECF) by its model, printer and counter (COO).
+        ' and number; a coupon (refECF) by its model, printer and counter (COO); each after the NFref before it, before tpImp.
         Dim Chaves_Referenciadas As New List(Of String) From {Chave_Referenciada}
         For Each Referenciado In Dados.Referenciados
             Dim Referencia = Referenciado.Key, Emitente_Ref = If(Referenciado.Value, New Cli_For)
@@ -1070,7 +1070,7 @@ Public Class Classe_Movimento_NFe
                                        New XElement(N + "mod", CInt(Val(Referencia.Modelo)).ToString("00")), New XElement(N + "serie", CInt(Val(Referencia.Serie))),
                                        New XElement(N + "nNF", Referencia.Numero_Documento))
             End Select
-            Ide.Add(New XElement(N + "NFref", Ref))
+            Ide.Element(N + "tpImp").AddBeforeSelf(New XElement(N + "NFref", Ref))
         Next
 
         ' enderEmit / enderDest: street, number, complement, district, city (IBGE code and name), state, postcode, country, phone.
