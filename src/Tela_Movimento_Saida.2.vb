@@ -210,7 +210,14 @@ Partial Public Class Tela_Movimento_Saida
         Return Task.CompletedTask
     End Function
 
+    ''' <summary>The products given back in the Devolução tab are confirmed with the sale before it is written.</summary>
+    Protected Overrides Sub Iniciou_Realiza_Gravacao()
+        Controlador_Movimento.Confirmar_Troca()
+    End Sub
+
     Protected Overrides Sub Prepara_Aba_Financeiro()
+        ' The products given back in the Devolução tab count in the receipt, as the exchange's Confirmar makes them.
+        Controlador_Movimento.Confirmar_Troca()
         If _Detalhe_Cliente IsNot Nothing Then
             If Controlador_Movimento.Verifica_Limite_Credito Then
                 If Controlador_Movimento.Controlador_Cli_For.Linha.Limite_Credito_Validade.HasValue Then

@@ -250,7 +250,7 @@ Partial Public Class Tela_Movimento_Saida
         tela_operacao.Validar_Mesma_Operacao = False
         Visibilidade.SetVisibilidade_Atual(tela_operacao.B_Voltar, Visibility.Visible)
 
-        AddHandler tela_operacao.Concluiu_Troca, Sub(Operacao) Copia_Saida(Operacao.Ordem)
+        AddHandler tela_operacao.Concluiu_Troca, Sub(Operacao) If Operacao IsNot Nothing Then Copia_Saida(Operacao.Ordem)
 
 
         Exibir_Tela(tela_operacao, Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
@@ -277,6 +277,8 @@ Partial Public Class Tela_Movimento_Saida
     End Sub
 
     Private Async Sub Executa_Transforma_Orcamento_Saida(ByVal Operacao As Operacoes)
+        ' "Voltar" (no operation) goes back with nothing transformed.
+        If Operacao Is Nothing Then Exit Sub
         Await Copia_Saida(Operacao.Ordem)
     End Sub
 
@@ -300,7 +302,8 @@ Partial Public Class Tela_Movimento_Saida
 
     Private Async Sub Executa_Mantem_Orcamento_Cria_Venda(ByVal Operacao As Operacoes)
         ' Orcamento:=True keeps the quote and creates the sale from it. The quote-to-sale flow
-        ' above calls without it.
+        ' above calls without it. "Voltar" (no operation) goes back with nothing created.
+        If Operacao Is Nothing Then Exit Sub
         Await Copia_Saida(Operacao.Ordem, Orcamento:=True)
     End Sub
 

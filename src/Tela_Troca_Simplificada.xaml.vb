@@ -103,12 +103,7 @@ Public Class Tela_Troca_Simplificada : Inherits UserControl
     ''' counts in it and they are not offered again as pending ones) and the exchange closes.
     ''' </summary>
     Public Sub Confirma_Troca(sender As Object, e As System.Windows.RoutedEventArgs)
-        For Each Controlador_Entrada In Controlador_Movimento.Controladores_Entrada
-            Controlador_Entrada.Confirmado = Controlador_Entrada.Controlador_Itens.Lista_Sem_Excluidos.Count > 0
-        Next
-        Controlador_Movimento.Calcular_Valor_Produtos_Trocados()
-        Controlador_Movimento.Envia_Propriedade_Alterada("Valor_Total_Produtos_Trocados")
-        Controlador_Movimento.Envia_Propriedade_Alterada("Quantidade_Total_Produtos_Trocados")
+        Controlador_Movimento.Confirmar_Troca()
         Fecha_Tela(sender, e)
     End Sub
 

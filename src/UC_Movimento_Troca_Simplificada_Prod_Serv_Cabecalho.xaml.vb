@@ -146,13 +146,14 @@ Public Class UC_Movimento_Troca_Simplificada_Prod_Serv_Cabecalho
 
     ''' <summary>
     ''' Services cannot be exchanged. For products, unit price decimals follow the product's
-    ''' fractional price setting.
+    ''' fractional price setting, and the price is the one of the sale's price table.
     ''' </summary>
     Public Overrides Function Validar_ProdServ_Localizado(ByVal Item As Funcoes_Util_Dados.Retorno_Encontra_Produto) As Boolean
 
         If Item.Tipo = Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Servico) Then Return False
 
         Me.Controlador_Configuracoes_Prod_Serv_Cabecalho.CASAS_DECIMAIS_VALOR_UNITARIO = Item.Preco_Fracionado_Casas_Decimais
+        Me.Controlador_Movimento.Controlador_Itens.Linha.Ordem_Tabela_Preco = Me._Controlador_Tela_Saida.Linha.Ordem_Tabela_Preco
 
         Return True
 

@@ -87,6 +87,33 @@ Public Class Troca_Simplificada_Movimento_Testes
     End Sub
 
     ''' <summary>
+    ''' The Saídas screen's Devolução tab: 1 x 10,00 and 2 x 4,00 given back count nothing in the sale until confirmed with it, as
+    ''' the screen confirms them before its receipt and its save; then they pay 18,00 of it and their return is written with the
+    ''' sale, keeping it (Ordem_Movimento_Troca).
+    ''' </summary>
+    <Fact>
+    Public Sub Troca_Confirmada_Com_A_Venda_Conta_Nela_E_E_Gravada_Com_Ela()
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Venda As New Classe_Movimento_Saida_Tela_Saida
+                Venda.Nova_Linha()
+                Dim Devolucao As New Classe_Entrada_Tela_Troca_Simplificada(S9_Classe_Dados.S9DbContext.Conexao)
+                Devolucao.Controlador_Itens.Lista_Adiciona_Linha(Item(1D, 10D, 0D))
+                Devolucao.Controlador_Itens.Lista_Adiciona_Linha(Item(2D, 4D, 0D))
+                Venda.Controladores_Entrada.Add(Devolucao)
+                Venda.Calcular_Valor_Produtos_Trocados()
+                Assert.Equal(0D, Venda.Controlador_Formas_Recebimento_Pagamento.Valor_Produtos_Trocados)
+
+                Venda.Confirmar_Troca()
+                Assert.Equal(18D, Venda.Controlador_Formas_Recebimento_Pagamento.Valor_Produtos_Trocados)
+                Venda.Gravar()
+            End Sub)
+        Dim Movimentos = Servidor.Comandos.Select(Function(C, I) If(C.StartsWith("INSERT [dbo].[Movimento]("), Servidor.Valores(I), Nothing)).Where(Function(V) V IsNot Nothing).ToList()
+        Assert.Equal({"S", "E"}, Movimentos.Select(Function(M) CStr(M("Entrada_Saida"))))
+        Assert.Equal(CStr(Movimentos(0)("Ordem")), CStr(Movimentos(1)("Ordem_Movimento_Troca")))
+    End Sub
+
+    ''' <summary>
     ''' A return of the exchange written twice, as the sale writes it: the document its items were filed under (note 555) is
     ''' written with it once, under its key.
     ''' </summary>

@@ -102,6 +102,17 @@ Public Class Classe_Movimento_Saida_Tela_Saida
         Envia_Propriedade_Alterada("Quantidade_Total_Produtos_Trocados")
     End Sub
 
+    ''' <summary>
+    ''' Confirms with the sale the returns of its exchange that hold items given back (the exchange's Confirmar): their value
+    ''' counts in the sale's receipt and they are written with it (Entradas_Gravar_Com_Venda).
+    ''' </summary>
+    Public Sub Confirmar_Troca()
+        For Each Controlador_Entrada In _Controladores_Entrada
+            Controlador_Entrada.Confirmado = Controlador_Entrada.Controlador_Itens.Lista_Sem_Excluidos.Count > 0
+        Next
+        Calcular_Valor_Produtos_Trocados()
+    End Sub
+
     ''' <summary>The value (with discount) and the quantity of items given back.</summary>
     Public Shared Function Totalizar_Trocados(Itens As IEnumerable(Of Movimento_Item)) As (Valor As Decimal, Quantidade As Decimal)
         Return (Itens.Sum(Function(I) I.Preco_Total_Com_Desconto), Itens.Sum(Function(I) I.Quantidade))
