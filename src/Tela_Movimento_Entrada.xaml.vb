@@ -1899,10 +1899,26 @@ Public Class Tela_Movimento_Entrada
 
         AddHandler Tela.Concluiu_Troca,
             Sub(Operacao As Operacoes)
+                ' Voltar chooses no operation: the order stays as it is.
+                If Operacao Is Nothing Then Exit Sub
+                Dim Erro As Exception = Nothing
+                Try
+                    Controlador_Movimento.Transforma_Pedido_Compra(Operacao)
+                Catch ex As Exception
+                    Erro = ex
+                End Try
                 ' Reloads the order from Linha_Original.Ordem after the operation swap, so the
                 ' screen shows the record as saved with its new operation.
                 Reabrir_Movimento(Controlador_Movimento.Linha_Original.Ordem, , True)
-                Grava_Log_V2(Util.Log.Enum.Acao_BASICO.Editar, "Transformou o Pedido de Compra.")
+                ' Items the new operation refuses are listed as the operation swap lists them.
+                Dim Falhou = TryCast(Erro, S9_Excecao.Excecoes.Movimento.Troca_Operacao_Falhou)
+                If Falhou IsNot Nothing AndAlso Falhou.Lista_Erros.Count > 0 Then
+                    Exibir_Dialogo_Operacao(Button_Troca_Operacao, Falhou.Lista_Erros)
+                ElseIf Erro IsNot Nothing Then
+                    Exibir_Dialogo("Atenção", Erro.Message, Retorna_Objeto_Foco_Aba_Atual, False)
+                Else
+                    Grava_Log_V2(Util.Log.Enum.Acao_BASICO.Editar, "Transformou o Pedido de Compra.")
+                End If
             End Sub
 
         Modulo_Animacoes.Exibir_Tela(Tela, Tela_Raiz, Tela_Em_Si)

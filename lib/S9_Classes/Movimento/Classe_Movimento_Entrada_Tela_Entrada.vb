@@ -346,6 +346,25 @@ Public Class Classe_Movimento_Entrada_Tela_Entrada
     End Sub
 
     ''' <summary>
+    ''' Makes the confirmed purchase order read (Linha) a purchase of the operation given: the operation and its kind are the
+    ''' order's (Troca_Operacao) and the order is written so, its search row (Preencher_Pesquisa) too. As the partial receipt's
+    ''' entry keeps the stock of the items it receives, the items keep counting in the stock when the operation moves stock and
+    ''' stop counting when it does not; payables already made stay when the operation moves money and are undone when it does not
+    ''' (Classe_Movimento_Tela_Saida.Desfazer_Financeiro).
+    ''' </summary>
+    Public Sub Transforma_Pedido_Compra(Operacao As Operacoes)
+        Troca_Operacao(Operacao)
+        Dim Nova = Controlador_Operacoes.Linha
+        If Nova.Movimenta_Estoque = 0 Then Marcar_Estoque_Efetivado(Linha, Controlador_Itens.Lista_Produtos_Sem_Excluidos, False)
+        If Not Nova.Movimenta_Dinheiro AndAlso Linha.Efetivado_Financeiro Then
+            Classe_Movimento_Tela_Saida.Desfazer_Financeiro(Contexto_Linha, Linha.Ordem)
+            Linha.Ordem_Financeiro = 0
+            Linha.Efetivado_Financeiro = False
+        End If
+        Gravar()
+    End Sub
+
+    ''' <summary>
     ''' Brings in the items of a text file: one item a line, "code;quantity" or "code;quantity;unit price" (a tab may
     ''' stand for the semicolon). The lines refused are told together at the end (their number and why); the others stay.
     ''' </summary>
