@@ -199,6 +199,7 @@ Public Class ProdServLoteDetail
             End If
 
             Me._Item_Atual.Controlador_Movimento_Item_Lote.Gravar_Linha()
+            Grid_Produtos.Items.Refresh()
 
             Numero_Lote.Focus()
 
@@ -264,6 +265,7 @@ Public Class ProdServLoteDetail
                                                    ' "Não" is also the default button.
                                                    If d.Botao_Selecionado = "Não" Then Exit Sub
                                                    Me._Item_Atual.Controlador_Movimento_Item_Lote.Apagar_Lote(Lote_Selecionado)
+                                                   Grid_Produtos.Items.Refresh()
                                                    ' Once the last batch is removed, focus goes to
                                                    ' Numero_Lote instead of back to B_Apagar, ready for
                                                    ' a new entry.
@@ -285,6 +287,7 @@ Public Class ProdServLoteDetail
         AddHandler _Dialogo.Dialogo_Concluido, Sub(d, args)
                                                    If d.Botao_Selecionado = "Não" Then Exit Sub
                                                    Me._Item_Atual.Controlador_Movimento_Item_Lote.Apagar_Lista()
+                                                   Grid_Produtos.Items.Refresh()
                                                End Sub
 
     End Sub

@@ -39,15 +39,8 @@ Public Class Serie_Item_Testes
     ''' </summary>
     <Fact>
     Public Sub Lote_E_Serie_Digitados_Na_Compra_Sao_Cadastrados_E_Ligados_Ao_Item()
-        Dim Erro As Exception = New Exception("Não gravou.")
-        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
-            Sub()
-                Dim Compra As New Classe_Movimento_Entrada_Tela_Entrada
-                AddHandler Compra.Gravacao_Concluida, Sub(E) Erro = E
-                Compra.Nova_Linha()
-                Dim Item = Compra.Controlador_Itens.Instanciar_Linha()
-                Item.Linha_Banco_Dados.Ordem_Prod_Serv = 5
-                Item.Quantidade = 2D
+        Dim Servidor = Lote_Item_Testes.Compra_Gravada(2D,
+            Sub(Compra, Item)
                 Dim Lotes As New Classe_Movimento_Item_Lote(Item)
                 Lotes.Nova_Linha()
                 Lotes.Linha.Lote = "L1"
@@ -56,11 +49,8 @@ Public Class Serie_Item_Testes
                 Dim Series As New Classe_Movimento_Item_Serie(Item)
                 Series.Linha.Serie = "S1"
                 Series.Gravar_Linha()
-                Compra.Controlador_Itens.Lista_Adiciona_Linha(Item)
-                Compra.Gravar_Linha()
             End Sub)
 
-        Assert.Null(Erro)
         Dim Movimento = Servidor.Inserida("Movimento"), Linha_Item = Servidor.Inserida("View_Movimento_Prod_Serv")
         Dim Lote = Servidor.Inserida("Prod_Serv_Lote"), Serie = Servidor.Inserida("Prod_Serv_Serie")
         Assert.Equal({"L1", "5"}, {Lote("Lote"), Lote("Ordem_Prod_Serv")}.Select(Function(V) CStr(V)))

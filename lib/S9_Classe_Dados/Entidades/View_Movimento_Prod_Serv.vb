@@ -507,14 +507,12 @@ Public Class View_Movimento_Prod_Serv
         End Set
     End Property
 
-    Private _Quantidade_Falta_Lote As Decimal
-    Public Property Quantidade_Falta_Lote As Decimal
+    ''' <summary>The item's quantity its lots do not hold yet (below zero when they hold more).</summary>
+    <NotMapped>
+    Public ReadOnly Property Quantidade_Falta_Lote As Decimal
         Get
-            Return _Quantidade_Falta_Lote
+            Return Quantidade - If(NView_Movimento_Prod_Serv_Lote, New List(Of View_Movimento_Prod_Serv_Lote)).Sum(Function(L) L.Quantidade_Itens)
         End Get
-        Set(value As Decimal)
-            SetProperty(_Quantidade_Falta_Lote, value)
-        End Set
     End Property
 
     Private _ICMS_CST_CSOSN As String

@@ -6,6 +6,7 @@ Imports S9_Excecao.Excecoes.Validacao
 ''' entered; Gravar_Linha adds it to the item, which refuses the same lot twice.
 ''' </summary>
 Public Class Classe_Movimento_Item_Lote
+    Inherits JaltaRio_Classe_Dados.BindableBase
 
     Private ReadOnly _Item As Movimento_Item
     Private _Linha As View_Movimento_Prod_Serv_Lote
@@ -31,13 +32,13 @@ Public Class Classe_Movimento_Item_Lote
             Return _Linha
         End Get
         Set(value As View_Movimento_Prod_Serv_Lote)
-            _Linha = value
+            SetProperty(_Linha, value)
         End Set
     End Property
 
     ''' <summary>Starts a new lot of the item's product.</summary>
     Public Sub Nova_Linha()
-        _Linha = New View_Movimento_Prod_Serv_Lote With {.Ordem_Prod_Serv = If(_Item.Linha_Banco_Dados.Ordem_Prod_Serv, 0)}
+        Linha = New View_Movimento_Prod_Serv_Lote With {.Ordem_Prod_Serv = If(_Item.Linha_Banco_Dados.Ordem_Prod_Serv, 0)}
     End Sub
 
     ''' <summary>Whether the item already has the lot.</summary>
@@ -45,13 +46,14 @@ Public Class Classe_Movimento_Item_Lote
         Return _Lista_Utilizados.Any(Function(L) String.Equals(L.Lote, If(Texto, "").Trim, StringComparison.OrdinalIgnoreCase))
     End Function
 
-    ''' <summary>Adds the lot being entered to the item.</summary>
+    ''' <summary>Adds the lot being entered to the item and starts the next one.</summary>
     Public Sub Gravar_Linha()
         If _Linha Is Nothing OrElse String.IsNullOrWhiteSpace(_Linha.Lote) Then Throw New Campo_Obrigatorio_Branco("Lote")
         If _Lista_Utilizados.Contains(_Linha) Then Exit Sub
         If Localiza(_Linha.Lote) Then Throw New Campo_Incorreto("Lote", "O item já possui o lote " & _Linha.Lote & ".")
         _Linha.Ordem_Movimento = _Item.Linha_Banco_Dados.Ordem_Movimento
         _Lista_Utilizados.Add(_Linha)
+        Nova_Linha()
     End Sub
 
     Public Sub Apagar_Lote(Linha As View_Movimento_Prod_Serv_Lote)
