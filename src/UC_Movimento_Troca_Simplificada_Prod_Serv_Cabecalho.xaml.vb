@@ -244,6 +244,8 @@ Public Class UC_Movimento_Troca_Simplificada_Prod_Serv_Cabecalho
 
         If Sem_Documento_Referenciado Then
 
+            ' Cancelar files the item with no document: what was typed on the document screen (a document it refused) stays out.
+            Me.Controlador_Movimento.Controlador_Documentos_Fiscais_Referenciados.Nova_Linha()
             Controlador_Entrada = Me._Controlador_Tela_Saida.Controladores_Entrada.Where(
                 Function(Controlador As Classe_Entrada_Tela_Troca_Simplificada)
                     ' With no referenced document, reuse only an inbound return that has no
