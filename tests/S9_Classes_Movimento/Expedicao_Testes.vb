@@ -6,8 +6,9 @@ Imports Xunit
 Public Class Expedicao_Testes
 
     ''' <summary>
-    ''' Sale 101: 1001 x 2 and lot product 2001 x 3 with lot L-01 x 3, its operation asking for lots at the expedition. Read by
-    ''' product, 2001 is checked by the sale's lots; read again in the reader mode, L-99 is refused for 2001, L-01 typed again
+    ''' Sale 101: 1001 x 2 and lot product 2001 x 3 with lot L-01 x 3, its operation asking for lots at the expedition. Its
+    ''' "Conferir" on 2001 opens the lot panel, which gathers the other items' lots apart: 2001 keeps L-01, the panel's count
+    ''' check finds none missing and 2001 is checked. Read by product, 2001 is checked by the sale's lots; read again in the reader mode, L-99 is refused for 2001, L-01 typed again
     ''' on it is read; L-99 refused again, the next code, 1001, typed over the 2001 line is read on a new line, renaming no
     ''' item; L-01 is accepted and the sale, all checked, is released.
     ''' </summary>
@@ -24,6 +25,15 @@ Public Class Expedicao_Testes
                               DirectCast(Itens.Linha, Movimento_Item_Saida).Lote = Lote
                               Expedicao.Confirmar_Item_Conferencia(Itens.Linha)
                           End Sub
+                Expedicao.Controlador_Movimento.Carregar_Movimento_Completo(101).Wait()
+                Dim Item = Itens.Lista.First(Function(I) I.Linha_Banco_Dados.Codigo = "2001")
+                Item.Controlador_Movimento_Item_Lote.Lista_Utilizados.Clear()
+                For Each Outro In Itens.Lista_Tipo.Where(Function(I) I IsNot Item)
+                    Item.Controlador_Movimento_Item_Lote.Lista_Utilizados.AddRange(Outro.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Lote)
+                Next
+                Assert.Equal(0D, Item.Linha_Banco_Dados.Quantidade_Falta_Lote)
+                Item.Linha_Banco_Dados.Qtde_Conferir = Item.Linha_Banco_Dados.Quantidade
+                Expedicao.Confirmar_Item_Conferencia(Item)
                 Expedicao.Controlador_Movimento.Carregar_Movimento_Completo(101).Wait()
                 Ler("2001", 3D, "")
                 Expedicao.Controlador_Movimento.Carregar_Movimento_Completo(101).Wait()
