@@ -1395,12 +1395,10 @@ Public MustInherit Class Classe_Movimento
         For Each Lote In Origem.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Lote
             JaltaRio_Funcoes.Objetos.Transfere_Dados(Lote, Novo.Controlador_Movimento_Item_Lote.Linha, {"Ordem", "Ordem_Movimento", "Ordem_Movimento_Prod_Serv"}, Nothing, True)
             Novo.Controlador_Movimento_Item_Lote.Gravar_Linha()
-            Novo.Controlador_Movimento_Item_Lote.Nova_Linha()
         Next
         For Each Serie In Origem.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Serie
             JaltaRio_Funcoes.Objetos.Transfere_Dados(Serie, Novo.Controlador_Movimento_Item_Serie.Linha, {"Ordem", "Ordem_Movimento", "Ordem_Movimento_Prod_Serv"}, Nothing, True)
             Novo.Controlador_Movimento_Item_Serie.Gravar_Linha()
-            Novo.Controlador_Movimento_Item_Serie.Nova_Linha()
         Next
         If Not Manter_Estoque_Efetivado Then Novo.Linha_Banco_Dados.Estoque_Efetivado = 0
         Novo.Linha_Banco_Dados.Efetivado_Financeiro = False
