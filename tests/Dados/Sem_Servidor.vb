@@ -11,7 +11,7 @@ Imports S9_Classe_Dados
 ''' Comandos, as SQL Server would get it (its values in Valores: an insert's by column, with the new key as Ordem), and
 ''' answered with no rows (a query of one table given rows in Linhas, with all of them, whatever it filters; a join of a
 ''' table given rows under its name and " JOIN", rows named as the join's columns, the same); a save's
-''' row inserted gets a new key, the others are taken as written.
+''' row inserted gets a new key, the others are taken as written; a row deleted (by its Ordem) is no longer answered.
 ''' </summary>
 Public Class Sem_Servidor
     Implements IDbConnectionInterceptor, IDbCommandInterceptor, IDbTransactionInterceptor, IDisposable
@@ -47,6 +47,7 @@ Public Class Sem_Servidor
     ''' <summary>The rows the server holds, by table.</summary>
     Public Property Linhas As New Dictionary(Of String, IEnumerable)
     Private _Ultima_Chave As Integer
+    Private ReadOnly _Apagadas As New HashSet(Of String)
 
     Public Sub New()
         Versao_Fixa.Registrar()
@@ -101,7 +102,7 @@ Public Class Sem_Servidor
         Else
             Dim Lida = Regex.Match(Sql, "FROM\s+\[dbo\]\.\[(\w+)\] AS \[Extent1\]")
             Dim Chave = Lida.Groups(1).Value & If(Sql.Contains(" JOIN "), " JOIN", "")
-            If Lida.Success AndAlso Linhas.ContainsKey(Chave) Then Preencher(Tabela, Sql, Linhas(Chave).Cast(Of Object)().ToList())
+            If Lida.Success AndAlso Linhas.ContainsKey(Chave) Then Preencher(Tabela, Sql, Linhas(Chave).Cast(Of Object)().Where(Function(L) Not _Apagadas.Contains(Lida.Groups(1).Value & " " & CStr(L.GetType().GetProperty("Ordem")?.GetValue(L)))).ToList())
         End If
         Return Tabela.CreateDataReader()
     End Function
@@ -138,6 +139,8 @@ Public Class Sem_Servidor
     Public Sub NonQueryExecuting(command As DbCommand, interceptionContext As DbCommandInterceptionContext(Of Integer)) Implements IDbCommandInterceptor.NonQueryExecuting
         If Not E_Sem_Servidor(command.Connection) Then Exit Sub
         Guardar(command)
+        Dim Apagada = Regex.Match(command.CommandText, "^DELETE \[dbo\]\.\[(\w+)\]\s*WHERE \(\[Ordem\] = @0\)")
+        If Apagada.Success Then _Apagadas.Add(Apagada.Groups(1).Value & " " & CStr(Valores.Last()("@0")))
         interceptionContext.Result = 1
     End Sub
 

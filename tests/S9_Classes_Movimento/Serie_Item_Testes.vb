@@ -134,4 +134,42 @@ Public Class Serie_Item_Testes
         Assert.Equal(True, Servidor.Valores(Marcada)("@0"))
     End Sub
 
+    ''' <summary>
+    ''' A written sale and a written purchase read again (item 11: lots A1 and B1, serial numbers S1 and S2) and saved twice
+    ''' on one controller: B1 and S1 taken out of the item ("Remover", "Apagar") and C1 added, then all its lots ("Remover
+    ''' Todos"). Both saves write: each row taken out is deleted once, and S1 (serial number 7) no longer counts, available
+    ''' again after the sale, no longer after the purchase.
+    ''' </summary>
+    <Fact>
+    Public Sub Lotes_E_Series_Retirados_Do_Item_Gravado_Sao_Apagados()
+        For Each Entrada In {False, True}
+            Dim Linhas As New Dictionary(Of String, IEnumerable) From {
+                {"Movimento", {New Movimento With {.Ordem = 1, .Sequencia = 101, .Ordem_Filial = 3, .Entrada_Saida = If(Entrada, "E", "S")}}},
+                {"View_Movimento_Prod_Serv", {New View_Movimento_Prod_Serv With {.Ordem = 11, .Ordem_Movimento = 1, .Ordem_Prod_Serv = 5, .Quantidade = 2D, .Estoque_Efetivado = 2D}}},
+                {"View_Movimento_Prod_Serv_Lote", {21, 22}.Select(Function(O) New View_Movimento_Prod_Serv_Lote With {.Ordem = O, .Ordem_Movimento = 1, .Ordem_Movimento_Prod_Serv = 11, .Ordem_Prod_Serv_Lote = O, .Lote = "AB".Chars(O - 21) & "1", .Quantidade_Itens = 1D, .Estoque_Efetivado = 1D}).ToList()},
+                {"View_Movimento_Prod_Serv_Serie", {31, 32}.Select(Function(O) New View_Movimento_Prod_Serv_Serie With {.Ordem = O, .Ordem_Movimento = 1, .Ordem_Movimento_Prod_Serv = 11, .Ordem_Prod_Serv = 5, .Ordem_Prod_Serv_Serie = O - 24, .Serie = "S" & (O - 30), .Estoque_Efetivado = 1D}).ToList()},
+                {"Prod_Serv_Serie", {New Prod_Serv_Serie With {.Ordem = 7, .Ordem_Prod_Serv = 5, .Serie = "S1", .Disponivel = Entrada}}}}
+            Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+                Sub()
+                    Dim Movimento As Classe_Movimento = If(Entrada, New Classe_Movimento_Entrada_Tela_Entrada, CType(New Classe_Movimento_Saida_Tela_Saida, Classe_Movimento))
+                    Movimento.Nova_Linha()
+                    Assert.True(Movimento.Acha1(1L))
+                    Dim Item = Movimento.Controlador_Itens.Lista.Single()
+                    Dim Lotes = Item.Controlador_Movimento_Item_Lote, Series = Item.Controlador_Movimento_Item_Serie
+                    Lotes.Apagar_Lote(Item.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Lote.Single(Function(L) L.Lote = "B1"))
+                    Series.Apagar_Serie(Series.Lista_Utilizados.Single(Function(S) S.Serie = "S1"))
+                    Lotes.Linha.Lote = "C1"
+                    Lotes.Linha.Quantidade_Itens = 1D
+                    Lotes.Gravar_Linha()
+                    Movimento.Gravar()
+                    Lotes.Apagar_Lista()
+                    Movimento.Gravar()
+                End Sub, Linhas)
+
+            Dim Apagadas = Servidor.Comandos.Select(Function(C, I) If(C.StartsWith("DELETE"), CInt(Servidor.Valores(I)("@0")), 0)).Where(Function(O) O <> 0)
+            Assert.Equal({21, 22, 31, CInt(Servidor.Inserida("View_Movimento_Prod_Serv_Lote")("Ordem"))}.OrderBy(Function(O) O), Apagadas.OrderBy(Function(O) O))
+            Assert.Equal(Not Entrada, Servidor.Atualizada("Prod_Serv_Serie")("@0"))
+        Next
+    End Sub
+
 End Class

@@ -402,6 +402,7 @@ Public MustInherit Class Classe_Movimento_Item
     ''' </summary>
     Friend Sub Preparar_Gravacao(Contexto As S9DbContext, Ordem_Movimento As Integer)
         Dim Conjunto = Contexto.Set(Of View_Movimento_Prod_Serv)()
+        Apagar_Lotes_Series_Retirados(Contexto)
         Registrar_Lotes_Series(Contexto, Ordem_Movimento)
         Marcar_Lotes_Series(Contexto)
         For Each Item In _Lista.ToList
@@ -420,6 +421,22 @@ Public MustInherit Class Classe_Movimento_Item
             End If
         Next
         _Qtde_Original_Itens = _Lista.Count
+    End Sub
+
+    ''' <summary>
+    ''' The written lots and serial numbers taken out of the written items (the lot and serial panels' Remover and Remover
+    ''' Todos) are deleted as a deleted item's are, marked first as not counting (Marcar_Lotes_Series: a serial number that
+    ''' counted is marked back), so the lot balances and the serial numbers' availability no longer count them.
+    ''' </summary>
+    Private Sub Apagar_Lotes_Series_Retirados(Contexto As S9DbContext)
+        Dim Itens = _Lista.Select(Function(I) I.Linha_Banco_Dados).Where(Function(I) I.Ordem <> 0).ToDictionary(Function(I) I.Ordem)
+        Dim Lotes = Contexto.ChangeTracker.Entries(Of View_Movimento_Prod_Serv_Lote)().Where(Function(E) E.State <> EntityState.Deleted).Select(Function(E) E.Entity).
+                        Where(Function(L) Itens.ContainsKey(L.Ordem_Movimento_Prod_Serv) AndAlso Not Itens(L.Ordem_Movimento_Prod_Serv).NView_Movimento_Prod_Serv_Lote.Contains(L)).ToList()
+        Dim Series = Contexto.ChangeTracker.Entries(Of View_Movimento_Prod_Serv_Serie)().Where(Function(E) E.State <> EntityState.Deleted).Select(Function(E) E.Entity).
+                        Where(Function(S) Itens.ContainsKey(S.Ordem_Movimento_Prod_Serv) AndAlso Not Itens(S.Ordem_Movimento_Prod_Serv).NView_Movimento_Prod_Serv_Serie.Contains(S)).ToList()
+        Marcar_Lotes_Series(Contexto, {New View_Movimento_Prod_Serv With {.Linha_Excluida = True, .NView_Movimento_Prod_Serv_Lote = Lotes, .NView_Movimento_Prod_Serv_Serie = Series}})
+        Contexto.Set(Of View_Movimento_Prod_Serv_Lote)().RemoveRange(Lotes)
+        Contexto.Set(Of View_Movimento_Prod_Serv_Serie)().RemoveRange(Series)
     End Sub
 
     ''' <summary>
