@@ -140,6 +140,9 @@ Public Class Tela_NFe_Exportar_XML
             Case Key.F2
                 ' Checking IsEnabled keeps F2 from exporting while the button is disabled. The
                 ' handler ignores sender and e.
+                ' The focus moves to the button first, as a click moves it, so the box being typed
+                ' in (the note numbers, the dates) hands its value on (LostFocus) before the export.
+                If B_Exportar.IsEnabled Then B_Exportar.Focus()
                 If B_Exportar.IsEnabled Then B_Exportar_Click(Nothing, Nothing)
             Case Key.Escape
                 If Botoes_Controle_Tela.IsEnabled Then Botoes_Controle_Tela.Fechar()

@@ -209,6 +209,47 @@ Public Class Campos_Ligados_Testes
     End Sub
 
     ''' <summary>
+    ''' Whole numbers typed in the numeric boxes whose text is bound (updated as the focus leaves) to whole-number members reach
+    ''' them: as the focus leaves, the box shows its value for the member's type (Regras_Numericas.Formatar_Para_Membro), and
+    ''' the binding converts that text by the type's converter in the screens' culture. Day 10 typed in the tab close with no
+    ''' customer closes every customer's account on the 10th, and the box emptied leaves no day (the screen refuses it); notes 5
+    ''' to 8 typed in the NF-e export export those (the received ones), then the boxes emptied the whole period.
+    ''' </summary>
+    <Fact>
+    Public Sub Numeros_Inteiros_Digitados_Chegam_Ao_Fechamento_E_A_Exportacao()
+        Dim Brasil = Globalization.CultureInfo.GetCultureInfo("pt-BR")
+        Dim Digitar = Sub(Dono As Object, Tela As String, Caixa As String, Texto As String)
+                          Dim Partes = Caminho(Tela, Caixa, "Text").Split("."c)
+                          Dim Objeto = Ler(Dono, String.Join(".", Partes.Take(Partes.Length - 1)))
+                          Dim Membro = Propriedade(Objeto, Partes.Last())
+                          Dim Mostrado = JaltaRioControls.Regras_Numericas.Formatar_Para_Membro(JaltaRioControls.Regras_Numericas.Converter(Texto, Brasil), 2, Texto, Membro.PropertyType, Brasil)
+                          Membro.SetValue(Objeto, ComponentModel.TypeDescriptor.GetConverter(Membro.PropertyType).ConvertFrom(Nothing, Brasil, Mostrado))
+                      End Sub
+        Dim Aberto = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)
+        Dim Fechamento As New Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2 With {.Data_Compras_Ate = New Date(2026, 6, 30), .Data_Type_Fechamento = 2}
+        Digitar(Fechamento, "Tela_Conta_Caderno_Fecha_Conta", "Dia_Fechamento_Conta", "10")
+        Fechamento.Fechar({7, 8}.Select(Function(C) New S9_Classe_Dados.View_Financeiro_Contas_Busca_Conta_Caderno With {.Ordem_Cli_For = C, .Tipo_Operacao = "S", .Valor_Base = 5D, .Situacao = Aberto}).ToList(),
+                          New Dictionary(Of Integer, Decimal), New Date(2026, 7, 1))
+        Assert.Equal({New Date(2026, 7, 10), New Date(2026, 7, 10)}, Fechamento.Fechamentos.Select(Function(C) C.Data_Vencimento.Value))
+        Digitar(Fechamento, "Tela_Conta_Caderno_Fecha_Conta", "Dia_Fechamento_Conta", "")
+        Assert.Null(Fechamento.Dia_Fechamento_Conta)
+
+        Dim Exportacao As New Classe_Movimento_NFe_Exportar_XML(S9_Ambiente.Enumerador.Movimento.Identificacao_Documento.NFe)
+        Dim Notas = Enumerable.Range(1, 10).Select(Function(N) NFe_Destinadas_Testes.Nota_Baixada(N, "2026-03-05", "11111111000191")).ToList()
+        Dim Pasta = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
+        IO.Directory.CreateDirectory(Pasta)
+        Try
+            For Each Faixa In {(De:="5", Ate:="8", Notas:=4), (De:="", Ate:="", Notas:=10)}
+                Digitar(Exportacao, "Tela_NFe_Exportar_XML", "Nota_Inicial", Faixa.De)
+                Digitar(Exportacao, "Tela_NFe_Exportar_XML", "Nota_Final", Faixa.Ate)
+                Assert.Equal(Faixa.Notas, Classe_Movimento_NFe_Exportar_XML.Exportar_Recebidas(Notas, Pasta, "55", Exportacao.Controlador_Filtro, "", ""))
+            Next
+        Finally
+            IO.Directory.Delete(Pasta, True)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' The entry settings' defaults: every setting ticked on its panel (where its check boxes bind) and the NF-e chosen as the
     ''' note model (by the value its list gives) are written, read back ticked by the settings the entry screen reads, and give
     ''' a new entry that model.

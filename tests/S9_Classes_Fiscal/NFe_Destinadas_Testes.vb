@@ -48,21 +48,23 @@ Public Class NFe_Destinadas_Testes
         Assert.Equal(Classe_NFe_Destinadas_Notas.Sem_Manifestacao, CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Primeira)))
     End Sub
 
+    ''' <summary>A received note downloaded (model 55, an exit addressed to 12.345.678/0001-95), as the received NF-e screen keeps it.</summary>
+    Friend Shared Function Nota_Baixada(Numero As Integer, Emissao As String, Emitente As String) As NFe_Destinadas_Notas
+        Dim Texto = "<nfeProc xmlns=""http://www.portalfiscal.inf.br/nfe""><NFe><infNFe><ide><mod>55</mod><nNF>" & Numero & "</nNF><dhEmi>" & Emissao &
+                    "T10:00:00-03:00</dhEmi><tpNF>1</tpNF></ide><emit><CNPJ>" & Emitente & "</CNPJ></emit><dest><CNPJ>12345678000195</CNPJ></dest></infNFe></NFe></nfeProc>"
+        Using Saida As New IO.MemoryStream
+            Using Zip As New IO.Compression.GZipStream(Saida, IO.Compression.CompressionMode.Compress)
+                Dim Bytes = Text.Encoding.UTF8.GetBytes(Texto)
+                Zip.Write(Bytes, 0, Bytes.Length)
+            End Using
+            Return New NFe_Destinadas_Notas With {.Chave_NFe = "CHAVE" & Numero, .Tem_NFe = True, .NFe_Zip = Convert.ToBase64String(Saida.ToArray())}
+        End Using
+    End Function
+
     ''' <summary>The NF-e export's "Recebidas" writes the downloaded received notes within its filters, as they came.</summary>
     <Fact>
     Public Sub Exportacao_Das_Recebidas_Grava_As_Notas_Baixadas_Do_Filtro()
-        Dim Nota = Function(Numero As Integer, Emissao As String, Emitente As String)
-                       Dim Texto = "<nfeProc xmlns=""http://www.portalfiscal.inf.br/nfe""><NFe><infNFe><ide><mod>55</mod><nNF>" & Numero & "</nNF><dhEmi>" & Emissao &
-                                   "T10:00:00-03:00</dhEmi><tpNF>1</tpNF></ide><emit><CNPJ>" & Emitente & "</CNPJ></emit><dest><CNPJ>12345678000195</CNPJ></dest></infNFe></NFe></nfeProc>"
-                       Using Saida As New IO.MemoryStream
-                           Using Zip As New IO.Compression.GZipStream(Saida, IO.Compression.CompressionMode.Compress)
-                               Dim Bytes = Text.Encoding.UTF8.GetBytes(Texto)
-                               Zip.Write(Bytes, 0, Bytes.Length)
-                           End Using
-                           Return New NFe_Destinadas_Notas With {.Chave_NFe = "CHAVE" & Numero, .Tem_NFe = True, .NFe_Zip = Convert.ToBase64String(Saida.ToArray())}
-                       End Using
-                   End Function
-        Dim Notas = {Nota(10, "2026-03-05", "11111111000191"), Nota(11, "2026-04-02", "11111111000191"), Nota(12, "2026-03-06", "22222222000191"),
+        Dim Notas = {Nota_Baixada(10, "2026-03-05", "11111111000191"), Nota_Baixada(11, "2026-04-02", "11111111000191"), Nota_Baixada(12, "2026-03-06", "22222222000191"),
                      New NFe_Destinadas_Notas With {.Chave_NFe = "RESUMO"}}
         Dim Filtro As New Classe_Movimento_NFe_Exportar_XML.Filtro_Exportacao("") With {.Data_Emissao_Inicial = #3/1/2026#, .Data_Emissao_Final = #3/31/2026#}
         Dim Pasta = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())

@@ -111,11 +111,22 @@ Public Class JaltaRioTextBoxNumerico
     Private Sub Mostrar_Valor()
         _Atualizando = True
         Try
-            Text = Regras_Numericas.Formatar(Valor, Casas_Decimais)
+            Text = Regras_Numericas.Formatar_Para_Membro(Valor, Casas_Decimais, Text, Tipo_Do_Membro_Ligado())
         Finally
             _Atualizando = False
         End Try
     End Sub
+
+    ''' <summary>
+    ''' O tipo do membro a que a tela liga o texto do campo (Nothing: sem ligação, ainda não achado ou por um conversor): a
+    ''' ligação que atualiza ao sair do campo entrega a ele o texto que Mostrar_Valor deixa, que deve ser um que o tipo aceite.
+    ''' </summary>
+    Private Function Tipo_Do_Membro_Ligado() As Type
+        Dim Ligacao As BindingExpression = GetBindingExpression(TextProperty)
+        If Ligacao Is Nothing OrElse Ligacao.ResolvedSource Is Nothing OrElse Ligacao.ParentBinding.Converter IsNot Nothing OrElse
+            String.IsNullOrEmpty(Ligacao.ResolvedSourcePropertyName) Then Return Nothing
+        Return System.ComponentModel.TypeDescriptor.GetProperties(Ligacao.ResolvedSource)(Ligacao.ResolvedSourcePropertyName)?.PropertyType
+    End Function
 
     ''' <summary>In the numeric field the Value is its Valor.</summary>
     Protected Overrides ReadOnly Property Propriedade_Value As DependencyProperty

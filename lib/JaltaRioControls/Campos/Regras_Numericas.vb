@@ -38,6 +38,19 @@ Public Class Regras_Numericas
     End Function
 
     ''' <summary>
+    ''' O texto do valor num campo cujo texto a tela liga a um membro do tipo Tipo_Membro (Nothing: não ligado): para um
+    ''' número inteiro (Integer, Integer? ...), sem casas decimais nem separador de milhar, como o WPF o converte para esse
+    ''' membro, e vazio se Texto estava vazio e o membro aceita Nothing; para outro, com as casas decimais do campo.
+    ''' </summary>
+    Public Shared Function Formatar_Para_Membro(Valor As Decimal, Decimais As Integer, Texto As String, Tipo_Membro As Type, Optional Cultura As CultureInfo = Nothing) As String
+        Dim Tipo As Type = If(Tipo_Membro Is Nothing, Nothing, If(Nullable.GetUnderlyingType(Tipo_Membro), Tipo_Membro))
+        Dim Codigo As TypeCode = If(Tipo Is Nothing OrElse Tipo.IsEnum, TypeCode.Empty, Type.GetTypeCode(Tipo))
+        If Codigo < TypeCode.SByte OrElse Codigo > TypeCode.UInt64 Then Return Formatar(Valor, Decimais, Cultura)
+        If String.IsNullOrWhiteSpace(Texto) AndAlso Tipo IsNot Tipo_Membro Then Return ""
+        Return Formatar(Arredondar(Valor, 0), "F0", 0, Cultura)
+    End Function
+
+    ''' <summary>
     ''' Formata com um formato .NET dado pela tela (StringFormat/FormatString: "N2", "C", "#,0" ...);
     ''' sem formato, usa as casas decimais.
     ''' </summary>
