@@ -111,7 +111,8 @@ Public Class JaltaRioTextBoxNumerico
     Private Sub Mostrar_Valor()
         _Atualizando = True
         Try
-            Text = Regras_Numericas.Formatar_Para_Membro(Valor, Casas_Decimais, Text, Tipo_Do_Membro_Ligado())
+            ' SetCurrentValue mantém a ligação da tela com o texto: um valor local tomaria o lugar de uma ligação OneWay.
+            SetCurrentValue(TextProperty, Regras_Numericas.Formatar_Para_Membro(Valor, Casas_Decimais, Text, Tipo_Do_Membro_Ligado()))
         Finally
             _Atualizando = False
         End Try
