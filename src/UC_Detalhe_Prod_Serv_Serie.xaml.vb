@@ -146,6 +146,7 @@ Partial Public Class UC_Detalhe_Prod_Serv_Serie
 
         Try
             Movimento_Item.Controlador_Movimento_Item_Serie.Gravar_Linha()
+            Grid_Series.Items.Refresh()
             ' Scrolling to the last item follows the newly recorded serial.
             Grid_Series.ScrollIntoView(Grid_Series.Items.Item(Grid_Series.Items.Count - 1))
             TextBox_Serie.Focus()
@@ -194,6 +195,7 @@ Partial Public Class UC_Detalhe_Prod_Serv_Serie
             ' Atualização de Fonte força a validação do Model.
             Me.TextBox_Serie.GetBindingExpression(TextBox.TextProperty).UpdateSource()
             Movimento_Item.Controlador_Movimento_Item_Serie.Gravar_Linha()
+            Grid_Series.Items.Refresh()
             Grid_Series.ScrollIntoView(Grid_Series.Items.Item(Grid_Series.Items.Count - 1))
             TextBox_Serie.Focus()
         Catch ex As Campo_Obrigatorio_Branco
@@ -285,6 +287,7 @@ Partial Public Class UC_Detalhe_Prod_Serv_Serie
         ' The default answer is "Não", so accepting the dialog without choosing keeps the list.
         If Dialogo_Modal.Mostrar("Atenção", "Deseja realmente remover todas as séries?", Button_Apagar, {"Sim", "Não"}, {"Estilo_Botao_Apagar", "Estilo_Botao_Busca"}, , "Não") = "Sim" Then
             Movimento_Item.Controlador_Movimento_Item_Serie.Apagar_Lista()
+            Grid_Series.Items.Refresh()
             TextBox_Serie.Focus()
         Else
             Button_Apagar_Tudo.Focus()
@@ -308,6 +311,7 @@ Partial Public Class UC_Detalhe_Prod_Serv_Serie
             For Each VS As S9_Classe_Dados.View_Movimento_Prod_Serv_Serie In Series_Selecionadas
                 Movimento_Item.Controlador_Movimento_Item_Serie.Apagar_Serie(VS)
             Next
+            Grid_Series.Items.Refresh()
             TextBox_Serie.Focus()
         End If
 
@@ -352,6 +356,7 @@ Partial Public Class UC_Detalhe_Prod_Serv_Serie
                 End Try
             Loop
         End Using
+        Grid_Series.Items.Refresh()
 
         ' The dialog appears only if at least one line failed. A fully successful import shows
         ' nothing.
