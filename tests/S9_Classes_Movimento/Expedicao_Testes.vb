@@ -60,7 +60,8 @@ Public Class Expedicao_Testes
     End Sub
 
     ''' <summary>
-    ''' Sale 101: 1001 x 2, lot product 2001 x 3 and serial product 3001 x 2 (S-1, S-2). By product, 2001 is read; in the
+    ''' Sale 101: 1001 x 2, lot product 2001 x 3 and serial product 3001 x 2 (S-1, S-2). "Conferir" on 3001 opens its serial
+    ''' panel, which gathers the other items' serial numbers apart: 3001 keeps S-1 and S-2. By product, 2001 is read; in the
     ''' reader mode S-9 is refused for 3001. Each time the grade code 5000 is typed over the current line (the box gives it
     ''' to the line), is refused as incomplete and shown on a new line: 2001 and 3001 keep their code, complete code and name,
     ''' in the list the checklist prints, and 1001 read next is read.
@@ -72,6 +73,12 @@ Public Class Expedicao_Testes
                 Dim Expedicao As New Classe_Movimento_Expedicao With {.Validar_Series_Informadas = True}
                 Dim Itens = Expedicao.Controlador_Movimento.Controlador_Itens
                 Expedicao.Controlador_Movimento.Carregar_Movimento_Completo(101).Wait()
+                Dim Serie = Itens.Lista.Last()
+                Serie.Controlador_Movimento_Item_Serie.Lista_Utilizados.Clear()
+                For Each Outro In Itens.Lista_Tipo.Where(Function(I) I IsNot Serie)
+                    Serie.Controlador_Movimento_Item_Serie.Lista_Utilizados.AddRange(Outro.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Serie)
+                Next
+                Assert.Equal({"S-1", "S-2"}, Serie.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Serie.Select(Function(S) S.Serie))
                 For Each Codigo In {"2001", "3001"}
                     Itens.Linha.Linha_Banco_Dados.Codigo = Codigo
                     Expedicao.Localiza_Produto_Lista_Conferencia(Codigo, S9_Ambiente.Enumerador.Teclado_Leitor_Contagem.Produto_Serv_Serie)

@@ -852,7 +852,7 @@ Public Class Movimento_Saida_Testes
             Sub()
                 Dim Venda = Venda_Com_Serie("S-001")
                 Venda.Adiciona_Prod_Serv(False)
-                Assert.Equal(11, Assert.Single(Assert.Single(Venda.Controlador_Itens.Lista_Sem_Excluidos).Controlador_Movimento_Item_Serie.Lista_Utilizados).Ordem_Prod_Serv_Serie)
+                Assert.Equal(11, Assert.Single(Assert.Single(Venda.Controlador_Itens.Lista_Sem_Excluidos).Controlador_Movimento_Item_Serie.Lista).Ordem_Prod_Serv_Serie)
             End Sub, New Dictionary(Of String, IEnumerable) From {{"Prod_Serv_Serie", {New Prod_Serv_Serie With {.Ordem = 11, .Ordem_Prod_Serv = 9, .Serie = "S-001", .Disponivel = True}}}})
         Consultas_Traduzidas_Testes.Servidor(
             Sub()

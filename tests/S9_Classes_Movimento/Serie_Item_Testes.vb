@@ -28,7 +28,7 @@ Public Class Serie_Item_Testes
         Series.Linha.Serie = "A2"
         Series.Gravar_Linha()
 
-        Assert.Equal({"A1", "A2"}, Series.Lista_Utilizados.Select(Function(L) L.Serie))
+        Assert.Equal({"A1", "A2"}, Series.Lista.Select(Function(L) L.Serie))
         Assert.Null(Series.Linha.Serie)
     End Sub
 
@@ -157,7 +157,7 @@ Public Class Serie_Item_Testes
                     Dim Item = Movimento.Controlador_Itens.Lista.Single()
                     Dim Lotes = Item.Controlador_Movimento_Item_Lote, Series = Item.Controlador_Movimento_Item_Serie
                     Lotes.Apagar_Lote(Item.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Lote.Single(Function(L) L.Lote = "B1"))
-                    Series.Apagar_Serie(Series.Lista_Utilizados.Single(Function(S) S.Serie = "S1"))
+                    Series.Apagar_Serie(Series.Lista.Single(Function(S) S.Serie = "S1"))
                     Lotes.Linha.Lote = "C1"
                     Lotes.Linha.Quantidade_Itens = 1D
                     Lotes.Gravar_Linha()

@@ -1367,7 +1367,7 @@ Public MustInherit Class Classe_Movimento
                 Controlador_Itens.Validar_Item(Novo)
                 If Entrada_Saida_Enum = Tipos_Operacao.Saida AndAlso Origem.Linha_Banco_Dados.Estoque_Efetivado <> 0 Then
                     Dim Series = Novo.Controlador_Movimento_Item_Serie
-                    Dim Fora = Series.Lista_Utilizados.FirstOrDefault(Function(S) Not Series.Localiza(S.Serie, False))
+                    Dim Fora = Series.Lista.FirstOrDefault(Function(S) Not Series.Localiza(S.Serie, False))
                     Series.Nova_Linha()
                     If Fora IsNot Nothing Then Throw New Campo_Incorreto("Serie", "A série " & Fora.Serie & " não está disponível para este produto.")
                 End If

@@ -3,24 +3,33 @@ Imports S9_Excecao.Excecoes.Validacao
 
 ''' <summary>
 ''' The serial numbers an item moves (Linha_Banco_Dados.NView_Movimento_Prod_Serv_Serie): Linha is the serial number being
-''' entered; Gravar_Linha adds it to the item, which refuses the same serial number twice.
+''' entered; Gravar_Linha adds it to the item (Lista), which refuses the same serial number twice. Lista_Utilizados holds
+''' apart the serial numbers the movement's other items use, which the screens gather as they open the item's serial numbers.
 ''' </summary>
 Public Class Classe_Movimento_Item_Serie
     Inherits JaltaRio_Classe_Dados.BindableBase
 
     Private ReadOnly _Item As Movimento_Item
     Private _Linha As View_Movimento_Prod_Serv_Serie
-    Private ReadOnly _Lista_Utilizados As List(Of View_Movimento_Prod_Serv_Serie)
+    Private ReadOnly _Lista As List(Of View_Movimento_Prod_Serv_Serie)
+    Private ReadOnly _Lista_Utilizados As New List(Of View_Movimento_Prod_Serv_Serie)
 
     Public Sub New(Item As Movimento_Item)
         _Item = Item
         Dim Atual = Item.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Serie
-        _Lista_Utilizados = If(TryCast(Atual, List(Of View_Movimento_Prod_Serv_Serie)), New List(Of View_Movimento_Prod_Serv_Serie)(If(Atual, New List(Of View_Movimento_Prod_Serv_Serie))))
-        Item.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Serie = _Lista_Utilizados
+        _Lista = If(TryCast(Atual, List(Of View_Movimento_Prod_Serv_Serie)), New List(Of View_Movimento_Prod_Serv_Serie)(If(Atual, New List(Of View_Movimento_Prod_Serv_Serie))))
+        Item.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Serie = _Lista
         Nova_Linha()
     End Sub
 
     ''' <summary>The serial numbers of the item.</summary>
+    Public ReadOnly Property Lista As List(Of View_Movimento_Prod_Serv_Serie)
+        Get
+            Return _Lista
+        End Get
+    End Property
+
+    ''' <summary>The serial numbers the movement's other items use.</summary>
     Public ReadOnly Property Lista_Utilizados As List(Of View_Movimento_Prod_Serv_Serie)
         Get
             Return _Lista_Utilizados
@@ -43,7 +52,7 @@ Public Class Classe_Movimento_Item_Serie
 
     ''' <summary>Whether the item already has the serial number.</summary>
     Public Function Localiza(Texto As String) As Boolean
-        Return _Lista_Utilizados.Any(Function(L) String.Equals(L.Serie, If(Texto, "").Trim, StringComparison.OrdinalIgnoreCase))
+        Return _Lista.Any(Function(L) String.Equals(L.Serie, If(Texto, "").Trim, StringComparison.OrdinalIgnoreCase))
     End Function
 
     ''' <summary>
@@ -82,20 +91,20 @@ Public Class Classe_Movimento_Item_Serie
     ''' <summary>Adds the serial number being entered to the item and starts the next one.</summary>
     Public Sub Gravar_Linha()
         If _Linha Is Nothing OrElse String.IsNullOrWhiteSpace(_Linha.Serie) Then Throw New Campo_Obrigatorio_Branco("Serie")
-        If _Lista_Utilizados.Contains(_Linha) Then Exit Sub
+        If _Lista.Contains(_Linha) Then Exit Sub
         If Localiza(_Linha.Serie) Then Throw New Campo_Incorreto("Serie", "O item já possui a série " & _Linha.Serie & ".")
         If Verificar_Configuracao AndAlso _Linha.Ordem_Prod_Serv_Serie = 0 Then Throw New Campo_Incorreto("Serie", "A série " & _Linha.Serie & " não está disponível para este produto.")
         _Linha.Ordem_Movimento = _Item.Linha_Banco_Dados.Ordem_Movimento
-        _Lista_Utilizados.Add(_Linha)
+        _Lista.Add(_Linha)
         Nova_Linha()
     End Sub
 
     Public Sub Apagar_Serie(Linha As View_Movimento_Prod_Serv_Serie)
-        _Lista_Utilizados.Remove(Linha)
+        _Lista.Remove(Linha)
     End Sub
 
     Public Sub Apagar_Lista()
-        _Lista_Utilizados.Clear()
+        _Lista.Clear()
     End Sub
 
 End Class
