@@ -173,10 +173,9 @@ Public Class JaltaRioDatePicker
         MyBase.OnPreviewTextInput(e)
     End Sub
 
-    Protected Overrides Sub OnLostKeyboardFocus(e As KeyboardFocusChangedEventArgs)
-        MyBase.OnLostKeyboardFocus(e)
-        If IsKeyboardFocusWithin OrElse _Popup.IsKeyboardFocusWithin Then Return
-        Atualiza_Data()
+    Public Overrides Sub Sair_Do_Campo()
+        MyBase.Sair_Do_Campo()
+        If Not _Popup.IsKeyboardFocusWithin Then Atualiza_Data()
     End Sub
 
     #Region "Propriedades das telas"

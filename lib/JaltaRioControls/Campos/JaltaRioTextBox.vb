@@ -352,7 +352,14 @@ Public Class JaltaRioTextBox
 
     Protected Overrides Sub OnLostKeyboardFocus(e As KeyboardFocusChangedEventArgs)
         MyBase.OnLostKeyboardFocus(e)
-        If IsKeyboardFocusWithin Then Return
+        If Not IsKeyboardFocusWithin Then Sair_Do_Campo()
+    End Sub
+
+    ''' <summary>
+    ''' O que sair do campo faz com o texto digitado; a tecla de função de uma tela o faz com o foco no campo
+    ''' (JaltaRioTela_Acoplavel), antes do LostFocus que entrega o texto.
+    ''' </summary>
+    Public Overridable Sub Sair_Do_Campo()
         If GetLimpar_Troca_Foco(Me) AndAlso Text <> _Texto_Ao_Focar Then
             Dim Ligacao As BindingExpression = GetBindingExpression(TextProperty)
             If Ligacao IsNot Nothing AndAlso Ligacao.ParentBinding.Mode = BindingMode.OneWay Then

@@ -181,9 +181,8 @@ Public Class JaltaRioTextBoxNumerico
         SelectAll()
     End Sub
 
-    Protected Overrides Sub OnLostKeyboardFocus(e As KeyboardFocusChangedEventArgs)
-        MyBase.OnLostKeyboardFocus(e)
-        If IsKeyboardFocusWithin Then Return
+    Public Overrides Sub Sair_Do_Campo()
+        MyBase.Sair_Do_Campo()
         Mostrar_Valor()
         If Regras_Validacao.Fora_Limites(Valor, Valor_Minimo, Valor_Maximo) Then
             Mensagem_Erro = Regras_Validacao.Mensagem_Fora_Limites(Titulo, Valor_Minimo, Valor_Maximo, Casas_Decimais)

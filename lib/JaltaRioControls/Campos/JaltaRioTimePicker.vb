@@ -35,9 +35,8 @@ Public Class JaltaRioTimePicker
         MyBase.OnPreviewTextInput(e)
     End Sub
 
-    Protected Overrides Sub OnLostKeyboardFocus(e As KeyboardFocusChangedEventArgs)
-        MyBase.OnLostKeyboardFocus(e)
-        If IsKeyboardFocusWithin Then Return
+    Public Overrides Sub Sair_Do_Campo()
+        MyBase.Sair_Do_Campo()
         Dim Hora As TimeSpan? = Regras_Data.Converter_Hora(Text)
         If Not Hora.HasValue AndAlso Not String.IsNullOrWhiteSpace(Text) Then
             Mensagem_Erro = "Hora inválida."

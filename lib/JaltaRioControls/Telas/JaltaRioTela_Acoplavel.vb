@@ -154,6 +154,12 @@ Public Class JaltaRioTela_Acoplavel
     Private _Ultimo_Foco As IInputElement
     Friend _Janela_Host As JaltaRioJanela_Host
 
+    Shared Sub New()
+        ' Every key passes first through the window that shows the screen (docked or not): PreviewKeyDown tunnels from the
+        ' window to the focused box, then KeyDown bubbles back through the screens' handlers.
+        EventManager.RegisterClassHandler(GetType(Window), Keyboard.PreviewKeyDownEvent, New KeyEventHandler(AddressOf Janela_PreviewKeyDown))
+    End Sub
+
     Public Sub New()
         Focusable = False
         AddHandler Loaded, AddressOf Tela_Loaded
@@ -447,6 +453,19 @@ Public Class JaltaRioTela_Acoplavel
         _Carregada = True
         RaiseEvent Carregando()
         RaiseEvent Carregar_Tela()
+    End Sub
+
+    ''' <summary>
+    ''' A function key (F1 to F24, Alt too) acts on what was typed, as the click on the screen's button does: before any
+    ''' screen's PreviewKeyDown or KeyDown sees it, the box with the keyboard focus hands its text on as leaving it would
+    ''' (a JaltaRioTextBox's Sair_Do_Campo, then LostFocus: the Text binding and the screen's lookups), the focus staying.
+    ''' </summary>
+    Private Shared Sub Janela_PreviewKeyDown(sender As Object, e As KeyEventArgs)
+        Dim Tecla = If(e.Key = Key.System, e.SystemKey, e.Key)
+        Dim Campo = TryCast(e.OriginalSource, Primitives.TextBoxBase)
+        If Campo Is Nothing OrElse Tecla < Key.F1 OrElse Tecla > Key.F24 Then Return
+        TryCast(Campo, JaltaRioTextBox)?.Sair_Do_Campo()
+        Campo.RaiseEvent(New RoutedEventArgs(LostFocusEvent, Campo))
     End Sub
 
     Private Sub Tela_PreviewGotKeyboardFocus(sender As Object, e As KeyboardFocusChangedEventArgs)
