@@ -1,5 +1,6 @@
 Imports S9_Classe_Dados
 Imports S9_Classes
+Imports S9_Excecao.Excecoes.Validacao
 Imports Xunit
 
 Public Class Serie_Item_Testes
@@ -30,6 +31,31 @@ Public Class Serie_Item_Testes
 
         Assert.Equal({"A1", "A2"}, Series.Lista.Select(Function(L) L.Serie))
         Assert.Null(Series.Linha.Serie)
+    End Sub
+
+    ''' <summary>
+    ''' The item's serial panel (purchase, sale, XML import, expedition) marks its box and tells the user of a refusal of the
+    ''' field "Série": a serial number typed again on an entry and on a sale, and on a sale one the product does not have
+    ''' available (its panel checks it); nothing is added.
+    ''' </summary>
+    <Fact>
+    Public Sub Serie_Repetida_Ou_Indisponivel_E_Recusada_No_Campo_Do_Painel()
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {{"Prod_Serv_Serie", {New Prod_Serv_Serie With {.Ordem = 11, .Ordem_Prod_Serv = 9, .Serie = "S-1", .Disponivel = True}}}}
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                For Each Item As Movimento_Item In {New Movimento_Item_Entrada, New Movimento_Item_Saida}
+                    Dim Entrada = TypeOf Item Is Movimento_Item_Entrada, Series = Item.Controlador_Movimento_Item_Serie
+                    Series.Verificar_Configuracao = Not Entrada
+                    Series.Localiza("S-1", Entrada)
+                    Series.Gravar_Linha()
+                    For Each Serie In If(Entrada, {"S-1"}, {"S-1", "NAO-EXISTE"})
+                        If Serie = "NAO-EXISTE" Then Linhas("Prod_Serv_Serie") = {}
+                        Series.Localiza(Serie, Entrada)
+                        Assert.Equal("Série", Assert.Throws(Of Campo_Incorreto)(Sub() Series.Gravar_Linha()).Nome_Campo)
+                    Next
+                    Assert.Equal("S-1", Assert.Single(Series.Lista).Serie)
+                Next
+            End Sub, Linhas)
     End Sub
 
     ''' <summary>

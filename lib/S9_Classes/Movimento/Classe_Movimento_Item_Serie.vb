@@ -92,8 +92,8 @@ Public Class Classe_Movimento_Item_Serie
     Public Sub Gravar_Linha()
         If _Linha Is Nothing OrElse String.IsNullOrWhiteSpace(_Linha.Serie) Then Throw New Campo_Obrigatorio_Branco("Serie")
         If _Lista.Contains(_Linha) Then Exit Sub
-        If Localiza(_Linha.Serie) Then Throw New Campo_Incorreto("Serie", "O item já possui a série " & _Linha.Serie & ".")
-        If Verificar_Configuracao AndAlso _Linha.Ordem_Prod_Serv_Serie = 0 Then Throw New Campo_Incorreto("Serie", "A série " & _Linha.Serie & " não está disponível para este produto.")
+        If Localiza(_Linha.Serie) Then Throw New Campo_Incorreto("Série", "O item já possui a série " & _Linha.Serie & ".")
+        If Verificar_Configuracao AndAlso _Linha.Ordem_Prod_Serv_Serie = 0 Then Throw New Campo_Incorreto("Série", "A série " & _Linha.Serie & " não está disponível para este produto.")
         _Linha.Ordem_Movimento = _Item.Linha_Banco_Dados.Ordem_Movimento
         _Lista.Add(_Linha)
         Nova_Linha()
