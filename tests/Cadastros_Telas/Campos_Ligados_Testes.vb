@@ -48,6 +48,7 @@ Public Class Campos_Ligados_Testes
     Public Sub Controles_Ligados_A_Membros_Do_Controlador()
         Ligados("UC_Baixa_Vale_v2", GetType(Classe_Financeiro_Vale_Funcionario), "", "Descricao_Baixa")
         Ligados("UC_Parametros_Filial_Feriados_Novo", GetType(Classe_Filial), "", "Data_Feriado", "TextBox_Descricao")
+        Ligados("UC_Parametros_Filial_Geral", GetType(Classe_Filial), "", "Razao_Social")
         Ligados("UC_Rec_Parcelamento", GetType(Classe_Formas_Recebimento_Pagamento_v2), "Tela_Pai.Controlador.",
                 "Combobox_Tipo", "Conta_Prevista", "Conta_Busca", "Data_Inicial", "Quantidade_Parcelas", "Intervalo", "Tipo_Intervalo")
         Ligados("UC_Pag_Cheques_v2", GetType(Classe_Formas_Recebimento_Pagamento_Parcela_Cheque_v2), "",
