@@ -23,4 +23,15 @@ Public Class Mala_Direta_Selecao_Testes
         Assert.Equal("ana@azul.com", Selecao.Juntar_Emails(Linhas))
     End Sub
 
+    ''' <summary>"Com compras" and "Sem compras" count sales: the exits they read leave the quotes out, as the reports do.</summary>
+    <Fact>
+    Public Sub Com_E_Sem_Compras_Deixam_Os_Orcamentos_De_Fora()
+        Dim Orcamento = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Saida.Orcamento))
+        For Each Selecao In {New Classe_Mala_Direta_Selecao With {.Com_Compras = True, .Data_Com_Compras_Inicial = #3/1/2026#, .Data_Com_Compras_Final = #3/2/2026#},
+                             New Classe_Mala_Direta_Selecao With {.Sem_Compras = True, .Data_Sem_Compras = #3/1/2026#}}
+            Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub() Selecao.Montar_Linhas(S9DbContext.Conectar(Sem_Servidor.Conexao, "")))
+            Assert.Contains(Orcamento, Servidor.Valores(Servidor.Comandos.FindIndex(Function(C) C.Contains("[dbo].[Cli_For] AS"))).Values)
+        Next
+    End Sub
+
 End Class

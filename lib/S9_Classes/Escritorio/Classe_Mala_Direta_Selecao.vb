@@ -363,7 +363,7 @@ Public Class Classe_Mala_Direta_Selecao
         End If
 
         Dim Saida = CStr(Ex_Enumeradores.Ler_Codigo(Tipos_Operacao.Saida))
-        Dim Vendas = Contexto.Set(Of Movimento)().Where(Function(M) M.Entrada_Saida = Saida AndAlso Not M.Apagado)
+        Dim Vendas = Sem_Orcamentos(Contexto.Set(Of Movimento)()).Where(Function(M) M.Entrada_Saida = Saida AndAlso Not M.Apagado)
         Select Case Compras
             Case Compras_Selecao.Sem_Compras
                 Dim Desde = Data_Sem_Compras.Value.Date
