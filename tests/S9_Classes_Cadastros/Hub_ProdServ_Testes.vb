@@ -161,7 +161,8 @@ Public Class Hub_ProdServ_Testes
     ''' <summary>
     ''' LOT1 with 10 in lot L-77, counted 7 in L-77, and SER1 with S-1 and S-2 in stock, counted S-1 (as many as it had when
     ''' the count started, S-2 came in since): the adjustment's exit takes 3 of L-77 and the serial number S-2 (no longer
-    ''' available), so the lots and serial numbers in stock follow the product's stock.
+    ''' available), so the lots and serial numbers in stock follow the product's stock; the exit takes the branch's next
+    ''' number (the branch has none yet: 1), which its search row shows.
     ''' </summary>
     <Fact>
     Public Sub Acerto_Da_Contagem_Move_Os_Lotes_E_As_Series_Contados()
@@ -184,6 +185,7 @@ Public Class Hub_ProdServ_Testes
                                            New View_Prod_Serv_Series With {.Ordem = 51, .Ordem_Prod_Serv = 2, .Ordem_Filial = 3, .Serie = "S-2"}}},
                 {"Prod_Serv_Serie", {New Prod_Serv_Serie With {.Ordem = 51, .Ordem_Prod_Serv = 2, .Serie = "S-2", .Disponivel = True}}}})
         Assert.Equal("S", CStr(Servidor.Inserida("Movimento")("Entrada_Saida")))
+        Assert.Equal(New Object() {1, "1"}, {Servidor.Inserida("Movimento")("Sequencia"), Servidor.Inserida("View_Movimento_Pesquisa")("Numero")})
         Dim Lote = Servidor.Inserida("View_Movimento_Prod_Serv_Lote"), Serie = Servidor.Inserida("View_Movimento_Prod_Serv_Serie")
         Assert.Equal(New Object() {40, 3D, 3D}, {Lote("Ordem_Prod_Serv_Lote"), Lote("Quantidade_Itens"), Lote("Estoque_Efetivado")})
         Assert.Equal(New Object() {51, 1D}, {Serie("Ordem_Prod_Serv_Serie"), Serie("Estoque_Efetivado")})

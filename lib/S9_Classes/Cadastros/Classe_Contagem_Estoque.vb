@@ -336,6 +336,7 @@ Public Class Classe_Contagem_Estoque
                                     If Do_Tipo.Count = 0 Then Continue For
                                     Dim Operacao = If(Entrada, Tipos_Operacao.Entrada, Tipos_Operacao.Saida)
                                     Dim Movimento As New Movimento With {.Ordem_Filial = Contagem.Ordem_Filial, .Data = Date.Today, .Efetivado_Estoque = True,
+                                                                         .Sequencia = Classe_Movimento.Proxima_Sequencia(Contexto.Set(Of Movimento)(), Contagem.Ordem_Filial),
                                                                          .Entrada_Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Operacao)),
                                                                          .Tipo_Operacao = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(If(Entrada, CType(Operacao_Entrada.Inventario, [Enum]), Operacao_Saida.SAIDA_AJUSTE_ESTOQUE))),
                                                                          .Observacao = "Acerto da contagem de estoque " & Contagem.Numero & " - " & Contagem.Descricao}
