@@ -135,6 +135,36 @@ Public Class Serie_Item_Testes
     End Sub
 
     ''' <summary>
+    ''' A written sale and a written purchase read again, their item 11 effected with the ESTOQUE button (Estoque_Det), undone
+    ''' on the same screen (Desefetivar) and effected again: each step writes the item's count (4, 0, 4), its serial number's
+    ''' and its movement's, as after the movement is read again.
+    ''' </summary>
+    <Fact>
+    Public Sub Estoque_Do_Botao_Desfeito_E_Refeito_Na_Mesma_Tela_E_Gravado()
+        For Each Entrada In {False, True}
+            Dim Linhas As New Dictionary(Of String, IEnumerable) From {
+                {"Movimento", {New Movimento With {.Ordem = 5, .Sequencia = 101, .Ordem_Filial = 3, .Entrada_Saida = If(Entrada, "E", "S")}}},
+                {"View_Movimento_Prod_Serv", {New View_Movimento_Prod_Serv With {.Ordem = 11, .Ordem_Movimento = 5, .Ordem_Prod_Serv = 5, .Quantidade = 4D}}},
+                {"View_Movimento_Prod_Serv_Serie", {New View_Movimento_Prod_Serv_Serie With {.Ordem = 31, .Ordem_Movimento = 5, .Ordem_Movimento_Prod_Serv = 11, .Ordem_Prod_Serv = 5, .Ordem_Prod_Serv_Serie = 7, .Serie = "S1"}}}}
+            Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+                Sub()
+                    Dim Movimento As Classe_Movimento = If(Entrada, New Classe_Movimento_Entrada_Tela_Entrada, CType(New Classe_Movimento_Saida_Tela_Saida, Classe_Movimento))
+                    Movimento.Nova_Linha()
+                    Assert.True(Movimento.Acha1(5L))
+                    Movimento.Estoque_Det_De_Item(Movimento.Controlador_Itens.Lista_Det.Single()).Salva()
+                    If Entrada Then Classe_Movimento_Tela_Saida.Desefetivar(Movimento, Nothing).Wait() Else DirectCast(Movimento, Classe_Movimento_Saida_Tela_Saida).Desefetivar_Movimento(False).Wait()
+                    Movimento.Estoque_Det_De_Item(Movimento.Controlador_Itens.Lista_Det.Single()).Salva()
+                End Sub, Linhas)
+
+            Dim Escritos = Function(Tabela As String, Coluna As String) Servidor.Comandos.Select(Function(C) Text.RegularExpressions.Regex.Match(C, "^UPDATE \[dbo\]\.\[" & Tabela & "\].*?\[" & Coluna & "\] = (@\d+)", Text.RegularExpressions.RegexOptions.Singleline)).
+                                   Select(Function(M, I) If(M.Success, Servidor.Valores(I)(M.Groups(1).Value), Nothing)).Where(Function(V) V IsNot Nothing).ToList()
+            Assert.Equal(New Object() {4D, 0D, 4D}, Escritos("View_Movimento_Prod_Serv", "Estoque_Efetivado"))
+            Assert.Equal(New Object() {1D, 0D, 1D}, Escritos("View_Movimento_Prod_Serv_Serie", "Estoque_Efetivado"))
+            Assert.Equal(New Object() {True, False, True}, Escritos("Movimento", "Efetivado_Estoque"))
+        Next
+    End Sub
+
+    ''' <summary>
     ''' A written sale and a written purchase read again (item 11: lots A1 and B1, serial numbers S1 and S2) and saved twice
     ''' on one controller: B1 and S1 taken out of the item ("Remover", "Apagar") and C1 added, then all its lots ("Remover
     ''' Todos"). Both saves write: each row taken out is deleted once, and S1 (serial number 7) no longer counts, available

@@ -1,3 +1,6 @@
+Imports System.Data.Entity
+Imports System.Data.Entity.Core.Objects
+Imports System.Data.Entity.Infrastructure
 Imports S9_Classe_Dados
 
 ''' <summary>
@@ -20,7 +23,8 @@ Public Class Estoque_Det
     ''' Writes the item's stock effect with its lots and serial numbers marked as a movement's save marks them
     ''' (Controlador_Itens.Marcar_Lotes_Series), and marks its movement's stock effected (Efetivado_Estoque), on its search
     ''' row too (View_Movimento_Pesquisa, which the searches and the cashier's list read); an item not yet written is written
-    ''' with its movement.
+    ''' with its movement. The rows the screen's context holds take what was written, as stored and as current, so the
+    ''' screen's next save (an undo, an edit) writes from what the database holds.
     ''' </summary>
     Public Sub Salva()
         Dim Linha_Item = _Item.Linha_Banco_Dados
@@ -31,6 +35,7 @@ Public Class Estoque_Det
             Exit Sub
         End If
         Dim Ordem = Linha_Item.Ordem
+        Dim Alterado = _Movimento.Movimento_Alterado
         Using Contexto As New S9DbContext(S9DbContext.Conexao)
             Dim Gravado = Contexto.Set(Of View_Movimento_Prod_Serv)().FirstOrDefault(Function(I) I.Ordem = Ordem)
             If Gravado Is Nothing Then Exit Sub
@@ -41,9 +46,20 @@ Public Class Estoque_Det
             Dim Pesquisa = Contexto.Set(Of View_Movimento_Pesquisa)().Find(Ordem_Movimento)
             If Pesquisa IsNot Nothing Then Pesquisa.Estoque_Efetivado = True
             _Movimento.Controlador_Itens.Marcar_Lotes_Series(Contexto, {Gravado})
+            Contexto.ChangeTracker.DetectChanges()
+            Dim Escritos = DirectCast(Contexto, IObjectContextAdapter).ObjectContext.ObjectStateManager.GetObjectStateEntries(EntityState.Modified).
+                               Select(Function(E) New With {E.EntityKey, .Valores = E.GetModifiedProperties().ToDictionary(Function(Nome) Nome, Function(Nome) E.CurrentValues(Nome))}).ToList()
             Contexto.SaveChanges()
+            Dim Tela = DirectCast(_Movimento.Contexto_Linha, IObjectContextAdapter).ObjectContext.ObjectStateManager
+            For Each Escrito In Escritos
+                Dim Lido As ObjectStateEntry = Nothing
+                If Not Tela.TryGetObjectStateEntry(Escrito.EntityKey, Lido) Then Continue For
+                For Each Valor In Escrito.Valores
+                    Dim Campo = _Movimento.Contexto_Linha.Entry(Lido.Entity).Property(Valor.Key)
+                    Campo.OriginalValue = Valor.Value : Campo.CurrentValue = Valor.Value
+                Next
+            Next
         End Using
-        Dim Alterado = _Movimento.Movimento_Alterado
         _Movimento.Linha.Efetivado_Estoque = True
         _Movimento.Movimento_Alterado = Alterado
     End Sub
