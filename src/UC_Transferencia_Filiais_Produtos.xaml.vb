@@ -22,6 +22,9 @@ Public Class UC_Transferencia_Filiais_Produtos
             If _UC_Prod_Serv_Cabecalho Is Nothing AndAlso value IsNot Nothing Then
                 Dim Configuracoes As New UC_Movimento_Prod_Serv_Cabecalho.Movimento_Prod_Serv_Cabecalho_Configuracoes
                 Configuracoes.TEXTO_LABEL_PROD_SERV = "Produtos"
+                ' The transfer has no lot or serial panel (Mostrar_Lotes, Mostrar_Series): they are typed on the item's line.
+                Configuracoes.PRODUTO_LOTE_UM_POR_LINHA = True
+                Configuracoes.PRODUTO_SERIE_UM_POR_LINHA = True
                 _UC_Prod_Serv_Cabecalho = New UC_Movimento_Prod_Serv_Cabecalho_Transferencia(Me, Configuracoes, value.Tela_Raiz, value.Tela_Em_Si, False)
                 Grid_Container_Cabecalho.Children.Add(_UC_Prod_Serv_Cabecalho)
             End If

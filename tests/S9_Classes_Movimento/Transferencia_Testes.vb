@@ -72,6 +72,29 @@ Public Class Transferencia_Testes
         Assert.Equal(3D, Classe_ProdServ_Estoque.Saldo(Itens, Movimentos, 9, 2))
     End Sub
 
+    ''' <summary>LOT1 x 4 and SER1 typed on the transfer's item lines, where its header takes them (it has no lot or serial panel), are the items'.</summary>
+    <Fact>
+    Public Sub Lote_E_Serie_Digitados_Na_Linha_Vao_Para_Os_Itens_Da_Transferencia()
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Transferencia As New Classe_Saida_Tela_Transferencia(False)
+                Transferencia.Linha = New S9_Classe_Dados.Movimento
+                For Each Produto In {9, 8}
+                    Transferencia.Controlador_Itens.Linha = New Movimento_Item_Saida With {.Quantidade = If(Produto = 9, 4D, 1D)}
+                    Transferencia.Controlador_Itens.Linha.Linha_Banco_Dados.Ordem_Prod_Serv = Produto
+                    Transferencia.Controlador_Itens.Linha.Controlador_Movimento_Item_Lote.Linha.Lote = If(Produto = 9, "LOT1", "")
+                    Transferencia.Controlador_Itens.Linha.Controlador_Movimento_Item_Serie.Linha.Serie = If(Produto = 8, "SER1", "")
+                    Transferencia.Adiciona_Prod_Serv(False)
+                Next
+                Dim Itens = Transferencia.Controlador_Itens.Lista_Sem_Excluidos.Cast(Of Movimento_Item_Saida).ToList()
+                ' As the products grid's "Série / Lote" column and the lot and serial views read them.
+                Assert.Equal({"LOT1", "SER1"}, Itens.Select(Function(I) I.Serie & I.Lote))
+                Assert.Equal(21, Assert.Single(Itens(0).Linha_Banco_Dados.NView_Movimento_Prod_Serv_Lote).Ordem_Prod_Serv_Lote)
+                Assert.Equal(11, Assert.Single(Itens(1).Linha_Banco_Dados.NView_Movimento_Prod_Serv_Serie).Ordem_Prod_Serv_Serie)
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Prod_Serv_Lote", {New S9_Classe_Dados.Prod_Serv_Lote With {.Ordem = 21, .Ordem_Prod_Serv = 9, .Lote = "LOT1", .Quantidade = 10D}}},
+                                                                  {"Prod_Serv_Serie", {New S9_Classe_Dados.Prod_Serv_Serie With {.Ordem = 11, .Ordem_Prod_Serv = 8, .Serie = "SER1", .Disponivel = True}}}})
+    End Sub
+
     ''' <summary>After Novo the screen shows no destination, and branch 2 chosen again in the search becomes the next transfer's.</summary>
     <Fact>
     Public Sub Segunda_Transferencia_Na_Tela_Toma_A_Filial_Escolhida_De_Novo()

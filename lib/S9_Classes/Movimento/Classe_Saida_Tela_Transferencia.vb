@@ -29,6 +29,14 @@ Public Class Classe_Saida_Tela_Transferencia
         End Get
     End Property
 
+    ''' <summary>The exit screen's settings, with the lots and serial numbers taken from the item's line, where the transfer's header has them.</summary>
+    Protected Overrides Function Criar_Configuracoes() As Classe_Configuracoes_Tela_Saida
+        Dim Configuracoes = MyBase.Criar_Configuracoes()
+        Configuracoes.PRODUTO_LOTE_UM_POR_LINHA = True
+        Configuracoes.PRODUTO_SERIE_UM_POR_LINHA = True
+        Return Configuracoes
+    End Function
+
     Public Overrides ReadOnly Property Entrada_Saida_Enum As Tipos_Operacao
         Get
             Return Tipos_Operacao.Saida

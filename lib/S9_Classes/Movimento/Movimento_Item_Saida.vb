@@ -43,20 +43,20 @@ Public Class Movimento_Item_Saida
         End Set
     End Property
 
-    ''' <summary>The serial number informed for the item (a product controlled by serial number).</summary>
+    ''' <summary>The serial number informed for the item (a product controlled by serial number); unless set, those the item moves.</summary>
     Public Property Serie As String
         Get
-            Return _Serie
+            Return If(_Serie <> "", _Serie, String.Join(", ", Linha_Banco_Dados.NView_Movimento_Prod_Serv_Serie.Select(Function(S) S.Serie)))
         End Get
         Set(value As String)
             SetProperty(_Serie, value)
         End Set
     End Property
 
-    ''' <summary>The lot informed for the item (a product controlled by lot).</summary>
+    ''' <summary>The lot informed for the item (a product controlled by lot); unless set, those the item moves.</summary>
     Public Property Lote As String
         Get
-            Return _Lote
+            Return If(_Lote <> "", _Lote, String.Join(", ", Linha_Banco_Dados.NView_Movimento_Prod_Serv_Lote.Select(Function(L) L.Lote)))
         End Get
         Set(value As String)
             SetProperty(_Lote, value)
