@@ -685,7 +685,7 @@ Partial Public Class DeliveryScreen
 
     Private Sub B_Despachar_Todos_MouseUp(sender As Object, e As RoutedEventArgs) Handles B_Despachar_Todos.MouseUp
 
-        If Controlador.Controlador_Entrega.Lista.Count = 0 Then
+        If Not Controlador.Controlador_Entrega.Todas.Any(Function(S) S.Ordem_Transporte <> 0) Then
             Dialogo.Exibir(Grid_Raiz, Tela_Em_Si, "Atenção", "Não há Saídas atribuidas a esse Frete.", Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Grande_Automatico, Nothing, B_Despachar_Tipos, Nothing, "", TextAlignment.Center, False, True, False)
             Exit Sub
         End If
@@ -700,7 +700,7 @@ Partial Public Class DeliveryScreen
     ''' </summary>
     Private Sub B_Despachar_Selecionado_MoseuUp(sender As Object, e As RoutedEventArgs) Handles B_Despachar_Selecionado.MouseUp
 
-        If Controlador.Controlador_Entrega.Lista.Count = 0 Then
+        If Not Controlador.Controlador_Entrega.Todas.Any(Function(S) S.Ordem_Transporte <> 0) Then
             Dialogo.Exibir(Grid_Raiz, Tela_Em_Si, "Atenção", "Não há Saídas atribuidas a esse Frete.", Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Grande_Automatico, Nothing, B_Despachar_Tipos, Nothing, "", TextAlignment.Center, False, True, False)
             Exit Sub
         End If
@@ -857,7 +857,7 @@ Partial Public Class DeliveryScreen
 
     Private Sub B_Emitir_NFe_Todos_MouseUp(sender As Object, e As RoutedEventArgs) Handles B_Emitir_NFe_Todos.MouseUp
 
-        If Controlador.Controlador_Entrega.Lista.Count = 0 Then
+        If Not Controlador.Controlador_Entrega.Todas.Any(Function(S) S.Ordem_Transporte <> 0) Then
             Dialogo.Exibir(Grid_Raiz, Tela_Em_Si, "Atenção", "Não há Saídas atribuidas a esse Frete.", Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Grande_Automatico, Nothing, B_Despachar_Tipos, Nothing, "", TextAlignment.Center, False, True, False)
             Exit Sub
         End If
@@ -868,7 +868,7 @@ Partial Public Class DeliveryScreen
 
     Private Sub B_Emitir_NFe_Selecionado_MouseUp(sender As Object, e As RoutedEventArgs) Handles B_Emitir_NFe_Selecionado.MouseUp
 
-        If Controlador.Controlador_Entrega.Lista.Count = 0 Then
+        If Not Controlador.Controlador_Entrega.Todas.Any(Function(S) S.Ordem_Transporte <> 0) Then
             Dialogo.Exibir(Grid_Raiz, Tela_Em_Si, "Atenção", "Não há Saídas atribuidas a esse Frete.", Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Grande_Automatico, Nothing, B_Despachar_Tipos, Nothing, "", TextAlignment.Center, False, True, False)
             Exit Sub
         End If
