@@ -1,3 +1,4 @@
+Imports System.Text.RegularExpressions
 Imports S9_Classe_Dados
 Imports S9_Classes
 Imports S9_Excecao.Excecoes.Validacao
@@ -44,5 +45,42 @@ Public Class Retorno_Entrega_Testes
                                                  Assert.Null(Retorno.Lista_Entregue.Single().Entregue_Para)
                                              End Sub, Linhas)
     End Sub
+
+    ''' <summary>
+    ''' A sale returned not delivered (its reason kept) and put in a vehicle again is written with no reason, so its next
+    ''' return lists it to be delivered; the plan read again after the writing is told to the screen (which takes its
+    ''' spinner off then).
+    ''' </summary>
+    <Fact>
+    Public Sub Venda_Nao_Entregue_Posta_De_Novo_Num_Veiculo_Perde_O_Motivo()
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {
+            {"Movimento_Entrega JOIN", {New Entrega_Da_Venda With {.Ordem = 1, .Ordem_Movimento = 7, .Ordem_Frete = 5, .Sequencia = 102}}},
+            {"View_Movimento_Entrega", {New View_Movimento_Entrega With {.Ordem = 3, .Ordem_Movimento = 7, .Motivo = "Cliente ausente"}}},
+            {"View_Transporte_Proprio", {New View_Transporte_Proprio With {.Ordem = 9, .Ordem_Frete = 5}}}}
+        Dim Erro As Exception = Nothing
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                                Dim Plano As New Classe_Transporte_Entrega
+                                                                Plano.Acha1_Tela_Entrega(5)
+                                                                Dim Lido As New Threading.ManualResetEventSlim
+                                                                AddHandler Plano.Gravacao_Ou_Despacho_Concluido, Sub(ex, Despachou)
+                                                                                                                     Erro = ex
+                                                                                                                     Plano.Atualiza_Veiculos_Disponiveis()
+                                                                                                                 End Sub
+                                                                AddHandler Plano.Pesquisas_Concluidas, Sub(s, e) Lido.Set()
+                                                                Plano.Controlador_Entrega.Lista.Single().Ordem_Transporte = 9
+                                                                Plano.Gravar(Plano.Lista_Veiculos_Disponiveis, False)
+                                                                Assert.True(Lido.Wait(10000))
+                                                            End Sub, Linhas)
+        Assert.Null(Erro)
+        Dim Motivo = Regex.Match(Servidor.Comandos.First(Function(C) C.StartsWith("UPDATE [dbo].[View_Movimento_Entrega]")), "\[Motivo\] = (@\d+)")
+        Assert.True(Motivo.Success)
+        Assert.Equal("", Servidor.Atualizada("View_Movimento_Entrega")(Motivo.Groups(1).Value))
+    End Sub
+
+    Private Class Entrega_Da_Venda
+        Inherits Movimento_Entrega
+        Public Property Sequencia As Integer
+        Public Property Ordem_Cli_For As Integer
+    End Class
 
 End Class

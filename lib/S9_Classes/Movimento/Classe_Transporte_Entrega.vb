@@ -95,11 +95,14 @@ Public Class Classe_Transporte_Entrega
 
     ''' <summary>Reads the vehicles again after a writing, keeping the freight.</summary>
     Public Sub Atualiza_Veiculos_Disponiveis()
+        Dim Erro As Exception = Nothing
         Try
             Carregar_Plano()
         Catch ex As Exception
-            RaiseEvent Pesquisas_Concluidas(Me, New Pesquisa_ConcluidaEventArgs(0, Nothing, ex))
+            Erro = ex
         End Try
+        ' The screen takes its spinner off when told the plan was read (Pesquisas_Concluidas).
+        RaiseEvent Pesquisas_Concluidas(Me, New Pesquisa_ConcluidaEventArgs(_Lista_Veiculos_Disponiveis.Count, _Lista_Veiculos_Disponiveis, Erro))
     End Sub
 
     ''' <summary>
@@ -256,6 +259,10 @@ Public Class Classe_Transporte_Entrega
         For Each Entrega In Contexto.Set(Of Movimento_Entrega)().Where(Function(E) Ordens_Movimento.Contains(E.Ordem_Movimento) AndAlso E.Ordem_Frete = _Ordem_Frete).ToList()
             Dim Ordem_Movimento = Entrega.Ordem_Movimento
             Entrega.Ordem_Transporte = Planos.First(Function(P) P.Ordem_Movimento = Ordem_Movimento).Ordem_Transporte
+        Next
+        ' A sale returned not delivered starts its next trip with no reason (its return kept it until it was planned again).
+        For Each Plano In Planos.Where(Function(P) P.Ordem_Transporte <> 0)
+            Plano.Motivo = ""
         Next
         For Each Veiculo In _Lista_Veiculos_Disponiveis
             Dim Ordem_Veiculo = Veiculo.Ordem
