@@ -159,6 +159,56 @@ Public Class JaltaRioComboBox
     Private Shared Sub Valor_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
         Dim Lista As JaltaRioComboBox = CType(d, JaltaRioComboBox)
         If Not Equals(Lista.SelectedValue, e.NewValue) Then Lista.SelectedValue = e.NewValue
+        If e.Property Is ValorProperty AndAlso Lista.Valor_Digitado AndAlso Not Equals(Lista.Valor_Do_Texto(), e.NewValue) Then Lista.Mostrar_Valor()
+    End Sub
+
+    ''' <summary>Numerico and Formato_Tipo make the list a box the value is typed in.</summary>
+    Private Shared Sub Digitado_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim Lista As JaltaRioComboBox = CType(d, JaltaRioComboBox)
+        If Lista.Numerico OrElse Not String.IsNullOrEmpty(Lista.Formato_Tipo) Then Lista.SetCurrentValue(IsEditableProperty, True)
+    End Sub
+
+    ''' <summary>An editable list with nothing to pick: its Valor is what is typed.</summary>
+    Private ReadOnly Property Valor_Digitado As Boolean
+        Get
+            Return IsEditable AndAlso Not HasItems
+        End Get
+    End Property
+
+    Private _Mostrando_Valor As Boolean
+
+    ''' <summary>
+    ''' The value of the text typed (Nothing when blank): with Numerico a number (a whole one with Numerico_Apenas_Inteiro,
+    ''' Nothing when it is none), else the text.
+    ''' </summary>
+    Private Function Valor_Do_Texto() As Object
+        If String.IsNullOrWhiteSpace(Text) Then Return Nothing
+        If Not Numerico Then Return Text
+        Dim Inteiro As Integer, Numero As Decimal
+        If Numerico_Apenas_Inteiro Then Return If(Integer.TryParse(Text, Inteiro), CObj(Inteiro), Nothing)
+        Return If(Regras_Numericas.Tentar_Converter(Text, Numero), CObj(Numero), Nothing)
+    End Function
+
+    ''' <summary>Shows Valor in the text: a whole number with Numerico_Zero_a_Esquerda digits at least.</summary>
+    Private Sub Mostrar_Valor()
+        _Mostrando_Valor = True
+        Try
+            SetCurrentValue(TextProperty, If(Numerico AndAlso TypeOf Valor Is Integer, CInt(Valor).ToString(New String("0"c, Math.Max(1, Numerico_Zero_a_Esquerda))), Convert.ToString(Valor)))
+        Finally
+            _Mostrando_Valor = False
+        End Try
+    End Sub
+
+    Protected Overrides Sub OnPropertyChanged(e As DependencyPropertyChangedEventArgs)
+        MyBase.OnPropertyChanged(e)
+        If e.Property Is TextProperty AndAlso Valor_Digitado AndAlso Not _Mostrando_Valor Then SetCurrentValue(ValorProperty, Valor_Do_Texto())
+    End Sub
+
+    ''' <summary>A Numerico box takes digits (and the decimal separator unless Numerico_Apenas_Inteiro); a Telefone one digits and a phone's marks.</summary>
+    Protected Overrides Sub OnPreviewTextInput(e As TextCompositionEventArgs)
+        If Numerico AndAlso Not Regras_Numericas.Digitacao_Valida(e.Text, If(Numerico_Apenas_Inteiro, 0, 28), False) Then e.Handled = True
+        If Formato_Tipo = "Telefone" AndAlso e.Text.Any(Function(C) Not Char.IsDigit(C) AndAlso "()-+ ".IndexOf(C) < 0) Then e.Handled = True
+        MyBase.OnPreviewTextInput(e)
     End Sub
 
     ''' <summary>The item given in SelectedItemBind is the one chosen.</summary>
@@ -204,6 +254,7 @@ Public Class JaltaRioComboBox
     Protected Overrides Sub OnLostKeyboardFocus(e As KeyboardFocusChangedEventArgs)
         MyBase.OnLostKeyboardFocus(e)
         If IsKeyboardFocusWithin OrElse IsDropDownOpen Then Return
+        If Valor_Digitado AndAlso Numerico Then Mostrar_Valor()
         If (Campo_Obrigatorio OrElse Requerido) AndAlso SelectedItem Is Nothing AndAlso String.IsNullOrWhiteSpace(Text) AndAlso Mensagem_Erro = "" Then
             Mensagem_Erro = Regras_Validacao.Mensagem_Campo_Obrigatorio(Titulo)
         End If
@@ -2217,7 +2268,7 @@ Public Class JaltaRioComboBox
         End Set
     End Property
 
-    Public Shared ReadOnly NumericoProperty As DependencyProperty = DependencyProperty.Register("Numerico", GetType(Boolean), GetType(JaltaRioComboBox))
+    Public Shared ReadOnly NumericoProperty As DependencyProperty = DependencyProperty.Register("Numerico", GetType(Boolean), GetType(JaltaRioComboBox), New PropertyMetadata(False, AddressOf Digitado_Mudou))
     Public Property Numerico As Boolean
         Get
             Return CType(GetValue(NumericoProperty), Boolean)
@@ -2287,7 +2338,7 @@ Public Class JaltaRioComboBox
         End Set
     End Property
 
-    Public Shared ReadOnly Formato_TipoProperty As DependencyProperty = DependencyProperty.Register("Formato_Tipo", GetType(String), GetType(JaltaRioComboBox))
+    Public Shared ReadOnly Formato_TipoProperty As DependencyProperty = DependencyProperty.Register("Formato_Tipo", GetType(String), GetType(JaltaRioComboBox), New PropertyMetadata(Nothing, AddressOf Digitado_Mudou))
     Public Property Formato_Tipo As String
         Get
             Return CType(GetValue(Formato_TipoProperty), String)
