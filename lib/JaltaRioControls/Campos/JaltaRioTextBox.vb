@@ -185,7 +185,7 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    ''' <summary>A seta para baixo dispara a busca do campo.</summary>
+    ''' <summary>A seta para baixo e o Enter disparam a busca do campo.</summary>
     Public Property Busca As Boolean
         Get
             Return CBool(GetValue(BuscaProperty))
@@ -298,7 +298,12 @@ Public Class JaltaRioTextBox
                     Pesquisar()
                 End If
             Case Key.Enter
-                If Busca_Ignora_Enter Then _Relogio.Stop()
+                If Busca_Ignora_Enter Then
+                    _Relogio.Stop()
+                ElseIf Busca AndAlso Not AcceptsReturn Then
+                    e.Handled = True
+                    Pesquisar()
+                End If
             Case Key.Up
                 If Not AcceptsReturn OrElse GetLineIndexFromCharacterIndex(CaretIndex) = 0 Then
                     Dim Args As New Seta_CimaEventArgs(Seta_CimaEvent, Me)
