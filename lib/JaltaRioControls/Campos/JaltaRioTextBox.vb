@@ -27,6 +27,14 @@ Public Class JaltaRioTextBox
     Private _Texto_Ao_Focar As String
     Private _Texto_Pelo_Binding As Boolean
 
+    Shared Sub New()
+        ' Every key passes first through the window that shows the box (a screen docked or not, or a window of its own, such
+        ' as the release code's before any screen opens): PreviewKeyDown tunnels from the window to the focused box, then
+        ' KeyDown bubbles back through the screens' handlers (JaltaRioTela_Acoplavel.Janela_PreviewKeyDown).
+        EventManager.RegisterClassHandler(GetType(Window), Keyboard.PreviewKeyDownEvent, New KeyEventHandler(AddressOf JaltaRioTela_Acoplavel.Janela_PreviewKeyDown))
+        EventManager.RegisterClassHandler(GetType(TextBox), LostFocusEvent, New RoutedEventHandler(AddressOf JaltaRioTela_Acoplavel.Campo_LostFocus))
+    End Sub
+
 #Region "Eventos"
 
     Public Shared ReadOnly Clicou_LupaEvent As RoutedEvent = EventManager.RegisterRoutedEvent("Clicou_Lupa", RoutingStrategy.Bubble, GetType(RoutedEventHandler), GetType(JaltaRioTextBox))

@@ -154,12 +154,6 @@ Public Class JaltaRioTela_Acoplavel
     Private _Ultimo_Foco As IInputElement
     Friend _Janela_Host As JaltaRioJanela_Host
 
-    Shared Sub New()
-        ' Every key passes first through the window that shows the screen (docked or not): PreviewKeyDown tunnels from the
-        ' window to the focused box, then KeyDown bubbles back through the screens' handlers.
-        EventManager.RegisterClassHandler(GetType(Window), Keyboard.PreviewKeyDownEvent, New KeyEventHandler(AddressOf Janela_PreviewKeyDown))
-    End Sub
-
     Public Sub New()
         Focusable = False
         AddHandler Loaded, AddressOf Tela_Loaded
@@ -460,12 +454,26 @@ Public Class JaltaRioTela_Acoplavel
     ''' screen's PreviewKeyDown or KeyDown sees it, the box with the keyboard focus hands its text on as leaving it would
     ''' (a JaltaRioTextBox's Sair_Do_Campo, then LostFocus: the Text binding and the screen's lookups), the focus staying.
     ''' </summary>
-    Private Shared Sub Janela_PreviewKeyDown(sender As Object, e As KeyEventArgs)
+    Friend Shared Sub Janela_PreviewKeyDown(sender As Object, e As KeyEventArgs)
         Dim Tecla = If(e.Key = Key.System, e.SystemKey, e.Key)
         Dim Campo = TryCast(e.OriginalSource, Primitives.TextBoxBase)
         If Campo Is Nothing OrElse Tecla < Key.F1 OrElse Tecla > Key.F24 Then Return
         TryCast(Campo, JaltaRioTextBox)?.Sair_Do_Campo()
+        _Campo_Entregue = TryCast(Campo, TextBox)
+        _Texto_Entregue = _Campo_Entregue?.Text
         Campo.RaiseEvent(New RoutedEventArgs(LostFocusEvent, Campo))
+    End Sub
+
+    Private Shared _Campo_Entregue As TextBox, _Texto_Entregue As String
+
+    ''' <summary>
+    ''' The focus then really leaving that box with the text it handed on (its LostFocus moves the focus or shows a message
+    ''' that takes it, or the key's handler moves it) does not run its LostFocus again on the same text.
+    ''' </summary>
+    Friend Shared Sub Campo_LostFocus(sender As Object, e As RoutedEventArgs)
+        If sender IsNot _Campo_Entregue OrElse _Campo_Entregue.IsFocused Then Return
+        e.Handled = _Campo_Entregue.Text = _Texto_Entregue
+        _Campo_Entregue = Nothing
     End Sub
 
     Private Sub Tela_PreviewGotKeyboardFocus(sender As Object, e As KeyboardFocusChangedEventArgs)
