@@ -83,6 +83,7 @@ Public Class Expedicao_Testes
                     Itens.Linha.Linha_Banco_Dados.Codigo = Codigo
                     Expedicao.Localiza_Produto_Lista_Conferencia(Codigo, S9_Ambiente.Enumerador.Teclado_Leitor_Contagem.Produto_Serv_Serie)
                     If Codigo = "3001" Then
+                        Assert.Equal("", DirectCast(Itens.Linha, Movimento_Item_Saida).Serie)
                         DirectCast(Itens.Linha, Movimento_Item_Saida).Serie = "S-9"
                         Assert.Throws(Of Campo_Incorreto)(Sub() Expedicao.Confirmar_Item_Conferencia(Itens.Linha))
                     End If

@@ -72,7 +72,10 @@ Public Class Transferencia_Testes
         Assert.Equal(3D, Classe_ProdServ_Estoque.Saldo(Itens, Movimentos, 9, 2))
     End Sub
 
-    ''' <summary>LOT1 x 4 and SER1 typed on the transfer's item lines, where its header takes them (it has no lot or serial panel), are the items'.</summary>
+    ''' <summary>
+    ''' LOT1 x 4 and SER1 typed on the transfer's item lines, where its header takes them (it has no lot or serial panel), are the items',
+    ''' shown by the products grid's "Série / Lote" column, as on the transfer read again.
+    ''' </summary>
     <Fact>
     Public Sub Lote_E_Serie_Digitados_Na_Linha_Vao_Para_Os_Itens_Da_Transferencia()
         Consultas_Traduzidas_Testes.Servidor(
@@ -86,13 +89,21 @@ Public Class Transferencia_Testes
                     Transferencia.Controlador_Itens.Linha.Controlador_Movimento_Item_Serie.Linha.Serie = If(Produto = 8, "SER1", "")
                     Transferencia.Adiciona_Prod_Serv(False)
                 Next
+                Dim Lida As New Classe_Saida_Tela_Transferencia(False)
+                Lida.Pesquisa_Linha(1, Usar_Ordem:=True).Wait()
+                For Each Controlador In {Transferencia, Lida}
+                    Assert.Equal({"LOT1", "SER1"}, Controlador.Controlador_Itens.Lista.Cast(Of Movimento_Item_Saida).Select(Function(I) I.Serie & I.Lote))
+                Next
                 Dim Itens = Transferencia.Controlador_Itens.Lista_Sem_Excluidos.Cast(Of Movimento_Item_Saida).ToList()
-                ' As the products grid's "Série / Lote" column and the lot and serial views read them.
-                Assert.Equal({"LOT1", "SER1"}, Itens.Select(Function(I) I.Serie & I.Lote))
                 Assert.Equal(21, Assert.Single(Itens(0).Linha_Banco_Dados.NView_Movimento_Prod_Serv_Lote).Ordem_Prod_Serv_Lote)
                 Assert.Equal(11, Assert.Single(Itens(1).Linha_Banco_Dados.NView_Movimento_Prod_Serv_Serie).Ordem_Prod_Serv_Serie)
             End Sub, New Dictionary(Of String, IEnumerable) From {{"Prod_Serv_Lote", {New S9_Classe_Dados.Prod_Serv_Lote With {.Ordem = 21, .Ordem_Prod_Serv = 9, .Lote = "LOT1", .Quantidade = 10D}}},
-                                                                  {"Prod_Serv_Serie", {New S9_Classe_Dados.Prod_Serv_Serie With {.Ordem = 11, .Ordem_Prod_Serv = 8, .Serie = "SER1", .Disponivel = True}}}})
+                                                                  {"Prod_Serv_Serie", {New S9_Classe_Dados.Prod_Serv_Serie With {.Ordem = 11, .Ordem_Prod_Serv = 8, .Serie = "SER1", .Disponivel = True}}},
+                                                                  {"Movimento", {New S9_Classe_Dados.Movimento With {.Ordem = 1, .Ordem_Filial = 3, .Entrada_Saida = "S"}}},
+                                                                  {"View_Movimento_Prod_Serv", {New S9_Classe_Dados.View_Movimento_Prod_Serv With {.Ordem = 31, .Ordem_Movimento = 1, .Numero_Linha = 1},
+                                                                                                New S9_Classe_Dados.View_Movimento_Prod_Serv With {.Ordem = 32, .Ordem_Movimento = 1, .Numero_Linha = 2}}},
+                                                                  {"View_Movimento_Prod_Serv_Lote", {New S9_Classe_Dados.View_Movimento_Prod_Serv_Lote With {.Ordem = 41, .Ordem_Movimento_Prod_Serv = 31, .Lote = "LOT1"}}},
+                                                                  {"View_Movimento_Prod_Serv_Serie", {New S9_Classe_Dados.View_Movimento_Prod_Serv_Serie With {.Ordem = 42, .Ordem_Movimento_Prod_Serv = 32, .Serie = "SER1"}}}})
     End Sub
 
     ''' <summary>After Novo the screen shows no destination, and branch 2 chosen again in the search becomes the next transfer's.</summary>

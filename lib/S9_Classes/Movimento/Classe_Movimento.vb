@@ -1007,7 +1007,8 @@ Public MustInherit Class Classe_Movimento
     ''' With the serial numbers or lots entered on the product line (PRODUTO_SERIE_UM_POR_LINHA, PRODUTO_LOTE_UM_POR_LINHA),
     ''' the one typed on the item's line becomes the item's, found among the product's as the serial panel finds one: an
     ''' exit takes one the product has (a serial number available), an entry brings in a new serial number. A refusal is
-    ''' told to the screen, which marks the box (Serie_Linha_Ocorreu_Erro, Lote_Linha_Ocorreu_Erro), and thrown on.
+    ''' told to the screen, which marks the box (Serie_Linha_Ocorreu_Erro, Lote_Linha_Ocorreu_Erro), and thrown on. An exit
+    ''' item keeps it as its Serie or Lote, which the transfer's and the service order's item grids show.
     ''' </summary>
     Private Sub Lancar_Serie_Lote_Linha(Item As Movimento_Item)
         Dim Entrada = Entrada_Saida_Enum = Tipos_Operacao.Entrada
@@ -1018,6 +1019,7 @@ Public MustInherit Class Classe_Movimento
                 If Not Item.Controlador_Movimento_Item_Serie.Localiza(Serie.Serie, Entrada) Then Throw New Campo_Obrigatorio_Branco("Série", "A série " & Serie.Serie.Trim & If(Entrada, " já existe", " não está disponível") & " para este produto.")
                 Serie.Ordem_Prod_Serv = Produto
                 Item.Controlador_Movimento_Item_Serie.Gravar_Linha()
+                If TypeOf Item Is Movimento_Item_Saida Then DirectCast(Item, Movimento_Item_Saida).Serie = Serie.Serie.Trim
             Catch ex As Exception
                 Avisar_Erro_Serie(ex)
                 Throw
@@ -1036,6 +1038,7 @@ Public MustInherit Class Classe_Movimento
                 Lote.Ordem_Prod_Serv = Produto
                 Lote.Quantidade_Itens = Item.Quantidade
                 Item.Controlador_Movimento_Item_Lote.Gravar_Linha()
+                If TypeOf Item Is Movimento_Item_Saida Then DirectCast(Item, Movimento_Item_Saida).Lote = Texto
             Catch ex As Exception
                 Avisar_Erro_Lote(ex)
                 Throw

@@ -158,6 +158,11 @@ Public Class Classe_Saida_Tela_Transferencia
         _Achou_Linha = Ordem_Movimento <> 0 AndAlso Acha1(Ordem_Movimento)
         If _Achou_Linha Then
             _Controlador_Saida_Transferencia.Pesquisar(CInt(Linha.Ordem))
+            ' The products grid's "Série / Lote" column shows those the items read move.
+            For Each Item In Controlador_Itens.Lista.OfType(Of Movimento_Item_Saida)()
+                Item.Serie = String.Join(", ", Item.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Serie.Select(Function(S) S.Serie))
+                Item.Lote = String.Join(", ", Item.Linha_Banco_Dados.NView_Movimento_Prod_Serv_Lote.Select(Function(L) L.Lote))
+            Next
         Else
             Nova_Linha()
         End If

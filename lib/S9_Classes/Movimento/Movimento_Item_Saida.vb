@@ -43,20 +43,20 @@ Public Class Movimento_Item_Saida
         End Set
     End Property
 
-    ''' <summary>The serial number informed for the item (a product controlled by serial number); unless set, those the item moves.</summary>
+    ''' <summary>The serial number informed for the item (a product controlled by serial number).</summary>
     Public Property Serie As String
         Get
-            Return If(_Serie <> "", _Serie, String.Join(", ", Linha_Banco_Dados.NView_Movimento_Prod_Serv_Serie.Select(Function(S) S.Serie)))
+            Return _Serie
         End Get
         Set(value As String)
             SetProperty(_Serie, value)
         End Set
     End Property
 
-    ''' <summary>The lot informed for the item (a product controlled by lot); unless set, those the item moves.</summary>
+    ''' <summary>The lot informed for the item (a product controlled by lot).</summary>
     Public Property Lote As String
         Get
-            Return If(_Lote <> "", _Lote, String.Join(", ", Linha_Banco_Dados.NView_Movimento_Prod_Serv_Lote.Select(Function(L) L.Lote)))
+            Return _Lote
         End Get
         Set(value As String)
             SetProperty(_Lote, value)
