@@ -449,33 +449,6 @@ Public Class JaltaRioTela_Acoplavel
         RaiseEvent Carregar_Tela()
     End Sub
 
-    ''' <summary>
-    ''' A function key (F1 to F24, Alt too) acts on what was typed, as the click on the screen's button does: before any
-    ''' screen's PreviewKeyDown or KeyDown sees it, the box with the keyboard focus hands its text on as leaving it would
-    ''' (a JaltaRioTextBox's Sair_Do_Campo, then LostFocus: the Text binding and the screen's lookups), the focus staying.
-    ''' </summary>
-    Friend Shared Sub Janela_PreviewKeyDown(sender As Object, e As KeyEventArgs)
-        Dim Tecla = If(e.Key = Key.System, e.SystemKey, e.Key)
-        Dim Campo = TryCast(e.OriginalSource, Primitives.TextBoxBase)
-        If Campo Is Nothing OrElse Tecla < Key.F1 OrElse Tecla > Key.F24 Then Return
-        TryCast(Campo, JaltaRioTextBox)?.Sair_Do_Campo()
-        _Campo_Entregue = TryCast(Campo, TextBox)
-        _Texto_Entregue = _Campo_Entregue?.Text
-        Campo.RaiseEvent(New RoutedEventArgs(LostFocusEvent, Campo))
-    End Sub
-
-    Private Shared _Campo_Entregue As TextBox, _Texto_Entregue As String
-
-    ''' <summary>
-    ''' The focus then really leaving that box with the text it handed on (its LostFocus moves the focus or shows a message
-    ''' that takes it, or the key's handler moves it) does not run its LostFocus again on the same text.
-    ''' </summary>
-    Friend Shared Sub Campo_LostFocus(sender As Object, e As RoutedEventArgs)
-        If sender IsNot _Campo_Entregue OrElse _Campo_Entregue.IsFocused Then Return
-        e.Handled = _Campo_Entregue.Text = _Texto_Entregue
-        _Campo_Entregue = Nothing
-    End Sub
-
     Private Sub Tela_PreviewGotKeyboardFocus(sender As Object, e As KeyboardFocusChangedEventArgs)
         _Ultimo_Foco = e.NewFocus
     End Sub
