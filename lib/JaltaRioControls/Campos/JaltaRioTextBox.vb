@@ -32,34 +32,24 @@ Public Class JaltaRioTextBox
         ' as the release code's before any screen opens): PreviewKeyDown tunnels from the window to the focused box, then
         ' KeyDown bubbles back through the screens' handlers (Janela_PreviewKeyDown).
         EventManager.RegisterClassHandler(GetType(Window), Keyboard.PreviewKeyDownEvent, New KeyEventHandler(AddressOf Janela_PreviewKeyDown))
-        EventManager.RegisterClassHandler(GetType(TextBox), LostFocusEvent, New RoutedEventHandler(AddressOf Campo_LostFocus))
     End Sub
 
     ''' <summary>
     ''' A function key (F1 to F24, Alt too) acts on what was typed, as the click on the screen's button does: before any
-    ''' screen's PreviewKeyDown or KeyDown sees it, the box with the keyboard focus hands its text on as leaving it would
-    ''' (a JaltaRioTextBox's Sair_Do_Campo, then LostFocus: the Text binding and the screen's lookups), the focus staying.
+    ''' screen's PreviewKeyDown or KeyDown sees it, the box with the keyboard focus hands on its own Text binding where it
+    ''' waits for the leave (LostFocus or the default; an Explicit one is the screen's to push), and a date or time box
+    ''' takes its value. Nothing else: the focus stays, and the box's leave (Sair_Do_Campo, the screens' LostFocus lookups
+    ''' and messages) runs when the focus really leaves it, as the screens' own handlers expect.
     ''' </summary>
     Private Shared Sub Janela_PreviewKeyDown(sender As Object, e As KeyEventArgs)
         Dim Tecla = If(e.Key = Key.System, e.SystemKey, e.Key)
-        Dim Campo = TryCast(e.OriginalSource, TextBoxBase)
+        Dim Campo = TryCast(e.OriginalSource, TextBox)
         If Campo Is Nothing OrElse Tecla < Key.F1 OrElse Tecla > Key.F24 Then Return
-        TryCast(Campo, JaltaRioTextBox)?.Sair_Do_Campo()
-        _Campo_Entregue = TryCast(Campo, TextBox)
-        _Texto_Entregue = _Campo_Entregue?.Text
-        Campo.RaiseEvent(New RoutedEventArgs(LostFocusEvent, Campo))
-    End Sub
-
-    Private Shared _Campo_Entregue As TextBox, _Texto_Entregue As String
-
-    ''' <summary>
-    ''' The focus then really leaving that box with the text it handed on (its LostFocus moves the focus or shows a message
-    ''' that takes it, or the key's handler moves it) does not run its LostFocus again on the same text.
-    ''' </summary>
-    Private Shared Sub Campo_LostFocus(sender As Object, e As RoutedEventArgs)
-        If sender IsNot _Campo_Entregue OrElse _Campo_Entregue.IsFocused Then Return
-        e.Handled = _Campo_Entregue.Text = _Texto_Entregue
-        _Campo_Entregue = Nothing
+        TryCast(Campo, JaltaRioDatePicker)?.Atualiza_Data()
+        TryCast(Campo, JaltaRioTimePicker)?.Atualiza_Hora()
+        Dim Ligacao = Campo.GetBindingExpression(TextProperty)
+        If Ligacao IsNot Nothing AndAlso Ligacao.IsDirty AndAlso (Ligacao.ParentBinding.UpdateSourceTrigger = UpdateSourceTrigger.LostFocus OrElse
+                                                             Ligacao.ParentBinding.UpdateSourceTrigger = UpdateSourceTrigger.Default) Then Ligacao.UpdateSource()
     End Sub
 
 #Region "Eventos"
@@ -396,8 +386,7 @@ Public Class JaltaRioTextBox
     End Sub
 
     ''' <summary>
-    ''' O que sair do campo faz com o texto digitado; a tecla de função de uma tela o faz com o foco no campo
-    ''' (Janela_PreviewKeyDown), antes do LostFocus que entrega o texto.
+    ''' O que sair do campo faz com o texto digitado (só quando o foco sai dele de fato).
     ''' </summary>
     Public Overridable Sub Sair_Do_Campo()
         If GetLimpar_Troca_Foco(Me) AndAlso Text <> _Texto_Ao_Focar Then

@@ -37,6 +37,11 @@ Public Class JaltaRioTimePicker
 
     Public Overrides Sub Sair_Do_Campo()
         MyBase.Sair_Do_Campo()
+        Atualiza_Hora()
+    End Sub
+
+    ''' <summary>Lê a hora digitada no campo e a grava em Hora_Do_Dia; texto inválido mostra a mensagem.</summary>
+    Public Sub Atualiza_Hora()
         Dim Hora As TimeSpan? = Regras_Data.Converter_Hora(Text)
         If Not Hora.HasValue AndAlso Not String.IsNullOrWhiteSpace(Text) Then
             Mensagem_Erro = "Hora inválida."
