@@ -1127,6 +1127,8 @@ Public Class Tela_Movimento_Ordem_Servico_Manutencao : Inherits UserControl : Im
     End Sub
 
     Private Sub Slider_Menu_SelectionChanged(ByVal sender As Object, ByVal e As SelectionChangedEventArgs) Handles Slider_Menu.SelectionChanged
+        ' The pages' combos and grids raise SelectionChanged too; only a tab change goes on.
+        If e.OriginalSource IsNot Slider_Menu Then Exit Sub
 
         ' Mostra ou esconde menu data 
         If Slider_Menu.SelectedIndex = 0 Then
@@ -1141,17 +1143,18 @@ Public Class Tela_Movimento_Ordem_Servico_Manutencao : Inherits UserControl : Im
         If Me.Aba_Itens_Utilizados.IsSelected Then
             ' Both the items tab and the services tab edit Controlador_Itens.Linha. Only the
             ' selected tab is bound; the other is unbound. The row is then reset with the
-            ' price table for that tab.
-            UC_Itens_Utilizados.UC_Prod_Serv_Cabecalho.DataContext = UC_Itens_Utilizados.UC_Prod_Serv_Cabecalho
+            ' price table for that tab. A page not shown yet has no header: its Loaded builds it,
+            ' bound to Controlador_Itens.
+            If UC_Itens_Utilizados.UC_Prod_Serv_Cabecalho IsNot Nothing Then UC_Itens_Utilizados.UC_Prod_Serv_Cabecalho.DataContext = Controlador.Controlador_Itens
             UC_Itens_Utilizados.DataContext = Controlador
             UC_Servicos.DataContext = Nothing
-            UC_Servicos.UC_Prod_Serv_Cabecalho.DataContext = Nothing
+            If UC_Servicos.UC_Prod_Serv_Cabecalho IsNot Nothing Then UC_Servicos.UC_Prod_Serv_Cabecalho.DataContext = Nothing
 
             Me.Inicializa_Linha_Item(Controlador.Ordem_Tabela_Preco_Produto)
         ElseIf Me.Aba_Servicos_Utilizar.IsSelected Then
             UC_Servicos.DataContext = Controlador
-            UC_Servicos.UC_Prod_Serv_Cabecalho.DataContext = UC_Servicos.UC_Prod_Serv_Cabecalho
-            UC_Itens_Utilizados.UC_Prod_Serv_Cabecalho.DataContext = Nothing
+            If UC_Servicos.UC_Prod_Serv_Cabecalho IsNot Nothing Then UC_Servicos.UC_Prod_Serv_Cabecalho.DataContext = Controlador.Controlador_Itens
+            If UC_Itens_Utilizados.UC_Prod_Serv_Cabecalho IsNot Nothing Then UC_Itens_Utilizados.UC_Prod_Serv_Cabecalho.DataContext = Nothing
             UC_Itens_Utilizados.DataContext = Nothing
 
             Me.Inicializa_Linha_Item(Controlador.Ordem_Tabela_Preco_Servico)
