@@ -4,7 +4,7 @@ Imports S9_Classe_Dados
 
 ''' <summary>
 ''' A service order as the reports by customer and by technician list it: its number, opening date (the movement's),
-''' customer, technician (the order's first), item, general kind, closed mark, delivery date (its finalization: no other date is kept
+''' customer, technician (the first its services carry), item (its registered product's name, or the name typed), general kind, closed mark, delivery date (its finalization: no other date is kept
 ''' when an order ends) and total.
 ''' </summary>
 Public Class Linha_OS
@@ -59,19 +59,23 @@ Public Class Linha_OS
     Friend Shared Function Ler(Filial As Integer, Data_Inicial As Date, Data_Final As Date, Cliente As Integer, Tecnico As Integer) As List(Of Linha_OS)
         Dim Inicio = Data_Inicial.Date, Fim = Data_Final.Date.AddDays(1)
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
-            Dim Pesquisas = Contexto.Set(Of View_Movimento_Pesquisa)()
+            Dim Produtos = Contexto.Set(Of Prod_Serv)()
+            Dim Servicos = From I In Contexto.Set(Of View_Movimento_Prod_Serv)() Join P In Produtos On I.Ordem_Prod_Serv Equals CType(P.Ordem, Integer?)
+                           Where Not I.Linha_Excluida AndAlso P.Tipo = "V" AndAlso I.Ordem_Vendedor <> 0 Select I
             Dim Funcionarios = Contexto.Set(Of Funcionarios)()
             Dim Lidas = (From O In Contexto.Set(Of Movimento_Ordem_Servico)().AsNoTracking()
                          Join M In Contexto.Set(Of Movimento)() On O.Ordem_Movimento Equals M.Ordem
                          Join C In Contexto.Set(Of Cli_For)() On M.Ordem_Cli_For Equals C.Ordem
-                         Let Ordem_Tecnico = Pesquisas.Where(Function(V) V.Ordem_Movimento = M.Ordem).Select(Function(V) V.Ordem_Tecnico1).FirstOrDefault()
+                         Let Ordem_Tecnico = Servicos.Where(Function(I) I.Ordem_Movimento = M.Ordem AndAlso (Tecnico = 0 OrElse I.Ordem_Vendedor = Tecnico)).
+                                                      OrderBy(Function(I) I.Numero_Linha).Select(Function(I) I.Ordem_Vendedor).FirstOrDefault()
                          Where Not M.Apagado AndAlso (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso
                                M.Data >= Inicio AndAlso M.Data < Fim AndAlso (Cliente = 0 OrElse M.Ordem_Cli_For = Cliente) AndAlso
                                (Tecnico = 0 OrElse Ordem_Tecnico = Tecnico)
                          Select O.Numero, M.Data, C.Codigo, C.Nome, O.Nome_Prod_Serv, O.Tipo_Geral, O.Fechada, O.Entregue_Data, M.Preco_Total_Com_Desconto_Somado,
+                                Nome_Produto = Produtos.Where(Function(P) P.Ordem = O.Ordem_Prod_Serv.Value).Select(Function(P) P.Nome).FirstOrDefault(),
                                 Nome_Tecnico = Funcionarios.Where(Function(F) F.Ordem = Ordem_Tecnico).Select(Function(F) F.Nome).FirstOrDefault()).ToList()
             Return Lidas.Select(Function(L) New Linha_OS With {
-                .Numero = L.Numero, .Data = L.Data, .Cliente = L.Codigo & " - " & L.Nome, .Tecnico = If(L.Nome_Tecnico, ""), .Item = L.Nome_Prod_Serv, .Tipo = L.Tipo_Geral,
+                .Numero = L.Numero, .Data = L.Data, .Cliente = L.Codigo & " - " & L.Nome, .Tecnico = If(L.Nome_Tecnico, ""), .Item = If(L.Nome_Produto, L.Nome_Prod_Serv), .Tipo = L.Tipo_Geral,
                 .Fechada = L.Fechada, .Entregue_Data = L.Entregue_Data, .Total = L.Preco_Total_Com_Desconto_Somado}).
                 OrderBy(Function(L) L.Data).ThenBy(Function(L) L.Numero).ToList()
         End Using

@@ -3,7 +3,7 @@ Imports S9_Classe_Dados
 
 ''' <summary>
 ''' A service given in a service order, as the service order reports list it: the order's number and date, its
-''' customer and technician, the service with its quantity and total, and whether it was concluded (the item's
+''' customer and technician (the service's own), the service with its quantity and total, and whether it was concluded (the item's
 ''' Servico_Concluido, which the order's maintenance screen turns on and off).
 ''' </summary>
 Public Class Linha_OS_Servico
@@ -30,14 +30,13 @@ Public Class Linha_OS_Servico
     Friend Shared Function Ler(Filial As Integer, Data_Inicial As Date, Data_Final As Date, Cliente As Integer, Servico As Integer, Tecnico As Integer) As List(Of Linha_OS_Servico)
         Dim Inicio = Data_Inicial.Date, Fim = Data_Final.Date.AddDays(1)
         Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
-            Dim Pesquisas = Contexto.Set(Of View_Movimento_Pesquisa)()
             Dim Funcionarios = Contexto.Set(Of Funcionarios)()
             Dim Lidas = (From O In Contexto.Set(Of Movimento_Ordem_Servico)().AsNoTracking()
                          Join M In Contexto.Set(Of Movimento)() On O.Ordem_Movimento Equals M.Ordem
                          Join I In Contexto.Set(Of View_Movimento_Prod_Serv)() On I.Ordem_Movimento Equals M.Ordem
                          Join P In Contexto.Set(Of Prod_Serv)() On I.Ordem_Prod_Serv Equals CType(P.Ordem, Integer?)
                          Join C In Contexto.Set(Of Cli_For)() On M.Ordem_Cli_For Equals C.Ordem
-                         Let Ordem_Tecnico = Pesquisas.Where(Function(V) V.Ordem_Movimento = M.Ordem).Select(Function(V) V.Ordem_Tecnico1).FirstOrDefault()
+                         Let Ordem_Tecnico = I.Ordem_Vendedor
                          Where Not M.Apagado AndAlso Not I.Linha_Excluida AndAlso P.Tipo = "V" AndAlso
                                M.Ordem_Filial = Filial AndAlso M.Data >= Inicio AndAlso M.Data < Fim AndAlso
                                (Cliente = 0 OrElse M.Ordem_Cli_For = Cliente) AndAlso (Servico = 0 OrElse P.Ordem = Servico) AndAlso
