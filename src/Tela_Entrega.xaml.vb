@@ -278,6 +278,8 @@ Partial Public Class DeliveryScreen
         ' The load runs on a worker thread; its end is reported through the controller's
         ' Pesquisas_Concluidas event, which hides the spinner and moves focus.
         Await Task.Run(Sub() Controlador.Acha1_Tela_Entrega(Valor_Localizar))
+        ' The plan just read holds no change until a sale is moved.
+        Dirty = False
 
     End Sub
 

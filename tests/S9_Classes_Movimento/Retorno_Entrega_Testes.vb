@@ -77,6 +77,21 @@ Public Class Retorno_Entrega_Testes
         Assert.Equal("", Servidor.Atualizada("View_Movimento_Entrega")(Motivo.Groups(1).Value))
     End Sub
 
+    ''' <summary>Each vehicle on the dispatch shows the code and name of its freight and of its driver, read from their registers.</summary>
+    <Fact>
+    Public Sub Despacho_Mostra_Frete_E_Motorista_Do_Veiculo()
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {
+            {"View_Transporte_Proprio", {New View_Transporte_Proprio With {.Ordem = 9, .Ordem_Frete = 5, .Ordem_Responsavel = 8}}},
+            {"Frete", {New Frete With {.Ordem = 5, .Codigo = "FR1", .Nome = "Frota Própria"}}},
+            {"Funcionarios", {New Funcionarios With {.Ordem = 8, .Codigo = "001", .Nome = "Zé"}}}}
+        Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                 Dim Despacho As New Classe_Transporte_Despacho
+                                                 Despacho.Pesquisar_Sincrono()
+                                                 Dim Veiculo = Despacho.Resultados.Cast(Of View_Transporte_Proprio)().Single()
+                                                 Assert.Equal({"FR1", "Frota Própria", "001", "Zé"}, {Veiculo.Transportadora_Codigo, Veiculo.Transportadora_Nome, Veiculo.Motorista_Codigo, Veiculo.Motorista_Nome})
+                                             End Sub, Linhas)
+    End Sub
+
     Private Class Entrega_Da_Venda
         Inherits Movimento_Entrega
         Public Property Sequencia As Integer

@@ -42,6 +42,16 @@ Public Class Classe_Transporte_Despacho
     Public Sub Pesquisar_Sincrono()
         Contexto_Lista = Nothing
         Executa_Pesquisa(Monta_Query_Pro(Contexto_Lista), 1, False, True)
+        ' The vehicle keeps its freight and driver by Ordem: their codes and names are read from their registers.
+        For Each Veiculo As View_Transporte_Proprio In Lista
+            Dim Ordem_Frete = Veiculo.Ordem_Frete, Ordem_Responsavel = Veiculo.Ordem_Responsavel
+            Dim Frete = Contexto_Lista.Set(Of Frete)().FirstOrDefault(Function(F) F.Ordem = Ordem_Frete)
+            Dim Motorista = Contexto_Lista.Set(Of Funcionarios)().FirstOrDefault(Function(F) F.Ordem = Ordem_Responsavel)
+            Veiculo.Transportadora_Codigo = Frete?.Codigo
+            Veiculo.Transportadora_Nome = Frete?.Nome
+            Veiculo.Motorista_Codigo = Motorista?.Codigo
+            Veiculo.Motorista_Nome = Motorista?.Nome
+        Next
         Envia_Propriedade_Alterada("Resultados")
     End Sub
 
