@@ -83,6 +83,24 @@ Public Class Compromissos_Testes
         Assert.Contains(Compromissos.Linha.Hora_Inicial.Value, {Meia_Hora(Antes), Meia_Hora(Depois)})
     End Sub
 
+    ''' <summary>The editor's date boxes show the appointment's days; a day typed in "Data Inicial" moves it (its end too), one in "Data Final" its end, the hours kept.</summary>
+    <Fact>
+    Public Sub Dia_Digitado_Nas_Datas_Do_Editor_Move_O_Compromisso_Com_As_Horas()
+        Dim Inicial = Campos_Ligados_Testes.Caminho("UC_Compromissos_Edicao", "Data_Inicial", "SelectedDate")
+        Dim Final = Campos_Ligados_Testes.Caminho("UC_Compromissos_Edicao", "Data_Final", "SelectedDate")
+        Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                 Dim Compromissos As New Classe_Compromissos With {.Data_Selecionada = #12/24/2026#}
+                                                 Compromissos.Nova_Linha()
+                                                 Compromissos.Linha.Hora_Inicial = #12/24/2026 9:00:00 AM#
+                                                 Compromissos.Linha.Hora_Final = #12/24/2026 10:30:00 AM#
+                                                 Assert.Equal(#12/24/2026#, Campos_Ligados_Testes.Ler(Compromissos, Inicial))
+                                                 Campos_Ligados_Testes.Escrever(Compromissos, Inicial, #12/25/2026#)
+                                                 Assert.Equal({#12/25/2026 9:00:00 AM#, #12/25/2026 10:30:00 AM#}, {Compromissos.Linha.Hora_Inicial.Value, Compromissos.Linha.Hora_Final.Value})
+                                                 Campos_Ligados_Testes.Escrever(Compromissos, Final, #12/26/2026#)
+                                                 Assert.Equal(#12/26/2026 10:30:00 AM#, Compromissos.Linha.Hora_Final.Value)
+                                             End Sub)
+    End Sub
+
     <Fact>
     Public Sub Calendario_Divide_A_Meia_Hora_Antes_O_Compromisso_E_A_Sobra_Depois()
         Dim Item As New View_Compromissos With {.Hora_Inicial = New Date(2026, 3, 10, 9, 10, 0), .Hora_Final = New Date(2026, 3, 10, 10, 40, 0)}

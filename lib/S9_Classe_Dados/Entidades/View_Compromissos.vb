@@ -121,4 +121,30 @@ Public Class View_Compromissos
         End Set
     End Property
 
+    ''' <summary>The starting day: another day moves the appointment (its end too), its hours kept.</summary>
+    <NotMapped>
+    Public Property Data_Inicial As Date?
+        Get
+            Return Hora_Inicial?.Date
+        End Get
+        Set(value As Date?)
+            If Not value.HasValue OrElse Not Hora_Inicial.HasValue Then Exit Property
+            Dim Dias = (value.Value.Date - Hora_Inicial.Value.Date).Days
+            Hora_Inicial = Hora_Inicial.Value.AddDays(Dias)
+            If Hora_Final.HasValue Then Hora_Final = Hora_Final.Value.AddDays(Dias)
+            Envia_Propriedade_Alterada("Data_Final")
+        End Set
+    End Property
+
+    ''' <summary>The ending day, its hour kept.</summary>
+    <NotMapped>
+    Public Property Data_Final As Date?
+        Get
+            Return Hora_Final?.Date
+        End Get
+        Set(value As Date?)
+            If value.HasValue AndAlso Hora_Final.HasValue Then Hora_Final = value.Value.Date + Hora_Final.Value.TimeOfDay
+        End Set
+    End Property
+
 End Class
