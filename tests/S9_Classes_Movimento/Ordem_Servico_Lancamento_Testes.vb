@@ -66,6 +66,22 @@ Public Class Ordem_Servico_Lancamento_Testes
         Assert.Equal({"0", "", ""}, {CStr(OS.Codigo_Cli_For), OS.Nome_Cli_For, OS.Controlador_Movimento_Ordem_Servico.Codigo_Prod_Serv})
     End Sub
 
+    ''' <summary>
+    ''' An order opened again (Editar, Acha1) shows the customer it keeps, so leaving his box (which compares the code
+    ''' shown with the customer read) keeps him.
+    ''' </summary>
+    <Fact>
+    Public Sub OS_Aberta_De_Novo_Mostra_O_Seu_Cliente()
+        Dim OS As Classe_Saida_Tela_Ordem_Servico_Lancamento = Nothing
+        Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                 OS = New Classe_Saida_Tela_Ordem_Servico_Lancamento
+                                                 Assert.True(OS.Acha1(41))
+                                             End Sub, New Dictionary(Of String, IEnumerable) From {
+                                                 {"Movimento", {New S9_Classe_Dados.Movimento With {.Ordem = 41, .Ordem_Cli_For = 7}}},
+                                                 {"Cli_For", {New S9_Classe_Dados.Cli_For With {.Ordem = 7, .Codigo = "1001", .Nome = "Cliente Um", .Status = 1}}}})
+        Assert.Equal({"1001", "Cliente Um"}, {CStr(OS.Codigo_Cli_For), OS.Nome_Cli_For})
+    End Sub
+
     ''' <summary>The service order search (and the OS import) lists service orders only, with no detail filter too.</summary>
     <Fact>
     Public Sub Busca_Sem_Filtro_Lista_So_Ordens_De_Servico()

@@ -92,10 +92,12 @@ Public Class Classe_Saida_Tela_Ordem_Servico
         Nome_Cli_For = ""
     End Sub
 
-    ''' <summary>Reads the movement with its items and its order data.</summary>
+    ''' <summary>Reads the movement with its items and its order data; the general tab shows the customer read with it.</summary>
     Public Overrides Function Acha1(Ordem As Long, Optional Incluir As String() = Nothing, Optional Novo_Contexto As Boolean = False) As Boolean
         If Not MyBase.Acha1(Ordem, Incluir, Novo_Contexto) Then Return False
         Controlador_Movimento_Ordem_Servico.Acha1_Movimento(Linha.Ordem)
+        Codigo_Cli_For = If(Linha.Ordem_Cli_For = 0, 0, CLng(Val(Controlador_Cli_For.Linha.Codigo)))
+        Nome_Cli_For = If(Linha.Ordem_Cli_For = 0, "", Controlador_Cli_For.Linha.Nome)
         Return True
     End Function
 
