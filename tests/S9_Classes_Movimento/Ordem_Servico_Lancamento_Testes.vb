@@ -82,6 +82,29 @@ Public Class Ordem_Servico_Lancamento_Testes
         Assert.Equal({"1001", "Cliente Um"}, {CStr(OS.Codigo_Cli_For), OS.Nome_Cli_For})
     End Sub
 
+    ''' <summary>
+    ''' The product being serviced, chosen from the register (Seta_Prod_Serv, which then empties the row's name typed for
+    ''' products without registration) and read again with its order, shows its name.
+    ''' </summary>
+    <Fact>
+    Public Sub Produto_Cadastrado_Mostra_O_Seu_Nome()
+        Dim Nomes As New List(Of String)
+        Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                 Dim OS As New Classe_Movimento_Ordem_Servico
+                                                 OS.Nova_Linha()
+                                                 OS.Ordem_Prod_Serv = 10
+                                                 OS.Nome_Prod_Serv = OS.Controlador_Prod_Serv.Linha.Nome
+                                                 OS.Linha.Nome_Prod_Serv = ""
+                                                 Nomes.Add(OS.Nome_Prod_Serv)
+                                                 Dim Aberta As New Classe_Movimento_Ordem_Servico
+                                                 Aberta.Acha1_Movimento(41)
+                                                 Nomes.Add(Aberta.Nome_Prod_Serv)
+                                             End Sub, New Dictionary(Of String, IEnumerable) From {
+                                                 {"Prod_Serv", {New S9_Classe_Dados.Prod_Serv With {.Ordem = 10, .Codigo = "10", .Nome = "Geladeira"}}},
+                                                 {"Movimento_Ordem_Servico", {New S9_Classe_Dados.Movimento_Ordem_Servico With {.Ordem = 41, .Ordem_Movimento = 41, .Ordem_Prod_Serv = 10, .Nome_Prod_Serv = ""}}}})
+        Assert.Equal({"Geladeira", "Geladeira"}, Nomes)
+    End Sub
+
     ''' <summary>The service order search (and the OS import) lists service orders only, with no detail filter too.</summary>
     <Fact>
     Public Sub Busca_Sem_Filtro_Lista_So_Ordens_De_Servico()

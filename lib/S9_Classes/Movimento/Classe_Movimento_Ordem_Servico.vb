@@ -61,9 +61,10 @@ Public Class Classe_Movimento_Ordem_Servico
         End Set
     End Property
 
-    ''' <summary>The name of the product being serviced (typed when it has no registration).</summary>
+    ''' <summary>The name of the product being serviced: the registered product's, else the one typed (the row's, kept for products without registration).</summary>
     Public Property Nome_Prod_Serv As String
         Get
+            If Linha IsNot Nothing AndAlso Linha.Ordem_Prod_Serv.HasValue AndAlso If(Controlador_Prod_Serv.Linha?.Ordem, 0) = Linha.Ordem_Prod_Serv.Value Then Return Controlador_Prod_Serv.Linha.Nome
             Return If(Linha Is Nothing, "", Linha.Nome_Prod_Serv)
         End Get
         Set(value As String)
@@ -274,6 +275,7 @@ Public Class Classe_Movimento_Ordem_Servico
     Public Function Acha1_Movimento(Ordem_Movimento As Integer) As Boolean
         If Acha1(Function(O) O.Ordem_Movimento = Ordem_Movimento, Nothing, True) Then
             If Linha.Ordem_Prod_Serv.HasValue AndAlso Controlador_Prod_Serv.Acha1(Linha.Ordem_Prod_Serv.Value) Then Codigo_Prod_Serv = Controlador_Prod_Serv.Linha.Codigo
+            Envia_Propriedade_Alterada("Nome_Prod_Serv")
             Mostrar_Funcionario_Entrega()
             Preencher_Valor_Credito_Gerado_Movimento()
             Return True
