@@ -436,6 +436,9 @@ Public Class UC_Movimento_Prod_Serv_Cabecalho_OS : Inherits UC_Movimento_Prod_Se
                                       Else
                                           Controlador_Movimento.Ordem_Tabela_Preco_Produto = Ordem_Tabela_Preco
                                       End If
+                                      ' The next line takes the order's price table of this header's kind, as the first one did (an
+                                      ' order's movement keeps none, so the line just made has none).
+                                      Ordem_Tabela_Preco = If(_Somente_Produto, Controlador_Movimento.Ordem_Tabela_Preco_Produto, Controlador_Movimento.Ordem_Tabela_Preco_Servico)
 
 
                                       ' Defaults are applied with the same order that was just

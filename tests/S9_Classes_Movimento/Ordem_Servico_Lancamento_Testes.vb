@@ -82,6 +82,17 @@ Public Class Ordem_Servico_Lancamento_Testes
         Assert.Equal({"1001", "Cliente Um"}, {CStr(OS.Codigo_Cli_For), OS.Nome_Cli_For})
     End Sub
 
+    ''' <summary>The first service of an order opened again takes the order's services price table, as on a new order.</summary>
+    <Fact>
+    Public Sub Servico_Da_OS_Aberta_De_Novo_Segue_A_Tabela_Da_OS()
+        Dim OS As Classe_Saida_Tela_Ordem_Servico_Lancamento = Nothing
+        Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                 OS = New Classe_Saida_Tela_Ordem_Servico_Lancamento With {.Ordem_Tabela_Preco_Servico = 4}
+                                                 OS.Acha1(41)
+                                             End Sub, New Dictionary(Of String, IEnumerable) From {{"Movimento", {New S9_Classe_Dados.Movimento With {.Ordem = 41}}}})
+        Assert.Equal(4, OS.Controlador_Itens.Linha.Linha_Banco_Dados.Ordem_Tabela_Preco)
+    End Sub
+
     ''' <summary>
     ''' The product being serviced, chosen from the register (Seta_Prod_Serv, which then empties the row's name typed for
     ''' products without registration) and read again with its order, shows its name.

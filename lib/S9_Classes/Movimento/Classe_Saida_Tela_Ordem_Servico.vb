@@ -98,6 +98,8 @@ Public Class Classe_Saida_Tela_Ordem_Servico
         Controlador_Movimento_Ordem_Servico.Acha1_Movimento(Linha.Ordem)
         Codigo_Cli_For = If(Linha.Ordem_Cli_For = 0, 0, CLng(Val(Controlador_Cli_For.Linha.Codigo)))
         Nome_Cli_For = If(Linha.Ordem_Cli_For = 0, "", Controlador_Cli_For.Linha.Nome)
+        ' Its next service takes the order's services price table, as on a new order (its movement keeps none).
+        Controlador_Itens.Inicializa_Padroes_Linha(Ordem_Tabela_Preco_Servico)
         Return True
     End Function
 
