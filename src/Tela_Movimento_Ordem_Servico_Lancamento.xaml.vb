@@ -681,6 +681,21 @@ Public Class Tela_Movimento_Ordem_Servico_Lancamento
                     Me._UC_Problema.Problema_Box1.Focus()
                 End If
 
+                ' What the general tab requires (the customer first) holds from every tab: a refusal is shown on the
+                ' general tab, as B_Gravar shows it there, and nothing is written.
+                Try
+                    Me.Controlador.Validar_Dados_Aba_Geral()
+                Catch ex As Exception
+                    e.Ocorreu_Erro = True
+                    Me.Aba_Geral.IsSelected = True
+                    If Me.Controlador.Linha.Ordem = 0 Then
+                        B_Gravar_Valida_Gravacao()
+                    Else
+                        S9_Funcoes.Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", S9_Funcoes.Tamanhos_Dialogo_Modal.Padrão, Nothing, Me.UC_Geral.Cliente_Busca)
+                    End If
+                    Exit Sub
+                End Try
+
                 ' Setting Valida_Gravacao to False stops this save from going ahead right away.
                 ' The save is started again by calling Gravar from the spinner's shown callback,
                 ' so the spinner is already on screen when the work begins.
