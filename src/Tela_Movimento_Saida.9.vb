@@ -329,6 +329,8 @@ Partial Public Class Tela_Movimento_Saida
                 Public Owner As ImportarOrdemServicoContext
 
                 Public Function HasImportedOrdemServico() As Boolean
+                    ' One imported into the sale being typed, which is not written yet, counts too.
+                    If Owner.Screen.Controlador_Movimento.OS_Importada_Pendente(Holder.Args.OS_Selecionada.Ordem) Then Return True
                     Using Contexto As S9DbContext = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
                         ' A service order counts as already imported if any
                         ' Movimento_Ordem_Servico_Importada row points at its Ordem. Each call

@@ -123,6 +123,30 @@ Public Class Movimento_Saida_Testes
     End Sub
 
     ''' <summary>
+    ''' Order 903 imported into a sale not written yet is taken as imported (the screen refuses it again); a new sale
+    ''' started instead has imported none.
+    ''' </summary>
+    <Fact>
+    Public Sub Ordem_De_Servico_Importada_Na_Venda_Nao_Gravada_Conta_Como_Importada()
+        Dim Importadas As New List(Of Boolean)
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Venda As New Classe_Movimento_Saida_Tela_Saida
+                Venda.Nova_Linha()
+                Dim OS As New Classe_Saida_Tela_Ordem_Servico
+                OS.Controlador_Movimento_Ordem_Servico.Linha = New Movimento_Ordem_Servico With {.Ordem = 903}
+                OS.Controlador_Itens.Lista_Adiciona_Linha(New Movimento_Item_Saida With {.Quantidade = 1D, .Preco_Unitario = 10D})
+                Importadas.Add(Venda.OS_Importada_Pendente(903))
+                Venda.Importar_Itens_Ordem_Servico(OS)
+                Importadas.Add(Venda.OS_Importada_Pendente(903))
+                Venda.Nova_Linha()
+                Importadas.Add(Venda.OS_Importada_Pendente(903))
+            End Sub)
+
+        Assert.Equal({False, True, False}, Importadas)
+    End Sub
+
+    ''' <summary>
     ''' Order 904 imported into a sale left for a new one, then order 902, whose only item has quantity 0, and order 903: 902's
     ''' item is refused and, the new sale written with its items, only 903 is kept as imported, so 902, once corrected, and 904
     ''' can still be imported.

@@ -281,6 +281,11 @@ Public Class Classe_Movimento_Saida_Tela_Saida
         Return Erros
     End Function
 
+    ''' <summary>Whether the service order (its key) was imported into the sale and waits for the sale to be written to count as imported.</summary>
+    Public Function OS_Importada_Pendente(Ordem_OS As Integer) As Boolean
+        Return _OS_Importadas_Pendentes.Contains(Ordem_OS)
+    End Function
+
     ''' <summary>
     ''' Writes the sale; once written, the returns of its exchange are written with it (Entradas_Gravar_Com_Venda) and
     ''' the service orders imported into it are kept as imported.
