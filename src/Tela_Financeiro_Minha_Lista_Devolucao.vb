@@ -52,6 +52,8 @@ Public MustInherit Class Tela_Financeiro_Minha_Lista_Devolucao
     Public Overrides Sub Clicou_Executar_Acao()
 
         Try
+            ' A panel is handed to the screens that fill it only when this opening builds one.
+            _Tela_Dev_Cheques = Nothing
             ' The open menu decides which grid's selection counts: the personal list when
             ' open, the filtered list when closed.
             If (Me.Menu_Aberto = False AndAlso Me.DataGrid_Lista_Filtrada.SelectedItems.Count = 0) OrElse (Me.Menu_Aberto = True AndAlso Me.DataGrid_Minha_Lista.SelectedItems.Count = 0) Then

@@ -186,6 +186,7 @@ Partial Public Class Tela_Financeiro_Minha_Lista_Devolucao_Depositados
 
         ' Runs only after both checks pass. The pre-fill below comes after this call.
         MyBase.Clicou_Executar_Acao()
+        If _Tela_Dev_Cheques Is Nothing Then Exit Sub
 
         Dim _CAIXA_PADRAO As New Classe_Funcionarios_Caixas_Padrao
 

@@ -297,6 +297,7 @@ Public Class Tela_Financeiro_Minha_Lista_Devolucao_Descontados
                 Exit Sub
             End If
             MyBase.Clicou_Executar_Acao()
+            If _Tela_Dev_Cheques Is Nothing Then Exit Sub
             ' The total is the sum of the selected accounts. Juros and taxa start at 0 on every
             ' run.
             Controlador_Devolucao.Valor_Total = Controlador.Valor_Somatoria_Lista_Selecionados
