@@ -108,6 +108,9 @@ Public Class Tela_Minha_Lista_Baixa_Descontados
 
             'Remove da Lista de Controle
             Observable.RemoveRange(Me.Controlador.Lista_Filtrada, Me.Controlador.Lista_Selecionados)
+            ' Minha Lista held the titles written off when it had any (Lista_Selecionados), so it leaves empty.
+            Me.Controlador.Minha_Lista.Clear()
+            Me.Mostra_Esconde_Minha_Lista(True)
 
         Catch ex As Exception
 
