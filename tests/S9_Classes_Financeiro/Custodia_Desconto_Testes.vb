@@ -45,8 +45,31 @@ Public Class Custodia_Desconto_Testes
         Controlador.Detalhe_Conta_Bancaria.Valor_Salvar = 2
         Controlador.Detalhe_Plano_Contas3_Conta_Pagar.Desabilita_Buscas = True
         Controlador.Detalhe_Plano_Contas3_Conta_Pagar.Valor_Salvar = 31
-        Assert.Throws(Of Campo_Incorreto)(Sub() Controlador.Custodiar_Cheques_Selecionados(Cheques_Escolhidos(60D, 40D)))
+        Assert.Throws(Of Campo_Incorreto)(Sub() Controlador.Custodiar_Cheques_Selecionados(Cheques_Escolhidos(60D, 40D)).GetAwaiter().GetResult())
         Assert.Equal(100D, Controlador.Valor_Total)
+    End Sub
+
+    ''' <summary>
+    ''' The second batch sent in custody on the screen starts as a new custody: its fee payable takes the custody's own
+    ''' description and today's date, not the history and date typed for the batch before.
+    ''' </summary>
+    <Fact>
+    Public Sub Segundo_Lote_Da_Custodia_Nao_Leva_O_Historico_Do_Anterior()
+        Dim Cheques As New List(Of Financeiro_Contas) From {New Financeiro_Contas With {.Ordem = 90, .Ordem_Filial = 3, .Valor_Total = 400D}}
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Custodia As New Classe_Financeiro_Contas_Manutencao_Custodia_Cheques_v2(Pagar_Receber.Receber, Tela_De_Origem.Custodia) With {
+                    .Valor_Taxa_Reais = 2.5D, .Descricao_Historico = "Custodia lote 1", .Data_Quitacao = #3/2/2026#}
+                For Each Detalhe As S9_Utilitarios_Dados.Detalhes_Sub_Tabela In {Custodia.Detalhe_Cli_For, Custodia.Detalhe_Conta_Bancaria, Custodia.Detalhe_Plano_Contas3_Conta_Pagar}
+                    Detalhe.Desabilita_Buscas = True
+                    Detalhe.Valor_Salvar = 1
+                Next
+                Assert.True(Custodia.Custodiar_Cheques_Selecionados(Cheques).Result)
+                Assert.True(Custodia.Custodiar_Cheques_Selecionados(Cheques).Result)
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Financeiro_Contas", Cheques}})
+        Dim Tarifas = Servidor.Valores.Where(Function(V, I) Servidor.Comandos(I).StartsWith("INSERT [dbo].[Financeiro_Contas](")).ToList()
+        Assert.Equal({"Custodia lote 1", "Tarifa de custódia de cheques"}, Tarifas.Select(Function(T) CStr(T("Descricao"))))
+        Assert.Equal({#3/2/2026#, Date.Today}, Tarifas.Select(Function(T) CDate(T("Data_Emissao"))))
     End Sub
 
     <Fact>

@@ -8,9 +8,15 @@ Public Class Classe_Financeiro_Contas_Manutencao_Custodia_Cheques_v2
         MyBase.New(Tipo_RecPag, Tela_Origem)
     End Sub
 
-    ''' <summary>Puts the cheques chosen in custody at the bank (Validar_Dados first). True when they were written.</summary>
-    Public Function Custodiar_Cheques_Selecionados(Cheques As IEnumerable) As Task(Of Boolean)
-        Return Enviar_Ao_Banco(Cheques, Situacao_Conta.EM_CUSTODIA, "Tarifa de custódia de cheques")
+    ''' <summary>
+    ''' Puts the cheques chosen in custody at the bank (Validar_Dados first). True when they were written; the next batch
+    ''' then starts as a new custody does, with no history and on today's date.
+    ''' </summary>
+    Public Async Function Custodiar_Cheques_Selecionados(Cheques As IEnumerable) As Task(Of Boolean)
+        If Not Await Enviar_Ao_Banco(Cheques, Situacao_Conta.EM_CUSTODIA, "Tarifa de custódia de cheques") Then Return False
+        Descricao_Historico = Nothing
+        Data_Quitacao = Date.Today
+        Return True
     End Function
 
 End Class
