@@ -74,6 +74,25 @@ Public Class Conta_Caderno_Fechamento_Testes
         Assert.Contains(CObj(Conta), Servidor.Valores(Ligacao).Values)
     End Sub
 
+    ''' <summary>
+    ''' A chart-of-accounts code typed that finds no plan is no plan given, so the screen refuses the close ("O Plano de
+    ''' Contas deve ser informado."); a code typed next that finds one is the plan given.
+    ''' </summary>
+    <Fact>
+    Public Sub Plano_De_Contas_Que_Nao_Existe_Nao_E_Informado()
+        Dim Planos As New List(Of Plano_Contas3), Codigos As New List(Of Object)
+        Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Fechamento As New Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2
+                Fechamento.Detalhe_Plano_Contas3.Valor_Chave = "100"
+                Codigos.Add(Fechamento.Plano3_Codigo)
+                Planos.Add(New Plano_Contas3 With {.Ordem = 5, .Codigo = "7", .Nome = "Vendas a prazo"})
+                Fechamento.Detalhe_Plano_Contas3.Valor_Chave = "7"
+                Codigos.Add(Fechamento.Plano3_Codigo)
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Plano_Contas3", Planos}})
+        Assert.Equal({Nothing, "7"}, Codigos)
+    End Sub
+
     ''' <summary>The closing day gives the due date offered: the day typed, or the chosen customer's own, of the month after the period.</summary>
     <Fact>
     Public Sub Dia_De_Fechamento_Da_O_Vencimento_Das_Contas()

@@ -150,19 +150,19 @@ Public Class Classe_Financeiro_Conta_Caderno_Fecha_Conta_v2
 
     Public ReadOnly Property Plano3_Codigo As Object
         Get
-            Return Detalhe_Plano_Contas3.Valor_Chave
+            Return If(Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Plano_Contas3) = 0, Nothing, Detalhe_Plano_Contas3.Valor_Chave)
         End Get
     End Property
 
     Public ReadOnly Property Conta_Bancaria As Object
         Get
-            Return Detalhe_Conta_Bancaria.Valor_Chave
+            Return If(Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Conta_Bancaria) = 0, Nothing, Detalhe_Conta_Bancaria.Valor_Chave)
         End Get
     End Property
 
     Public ReadOnly Property Operacao_Codigo As Object
         Get
-            Return Detalhe_Operacoes.Valor_Chave
+            Return If(Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Operacoes) = 0, Nothing, Detalhe_Operacoes.Valor_Chave)
         End Get
     End Property
 
