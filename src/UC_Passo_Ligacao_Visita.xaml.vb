@@ -30,12 +30,12 @@ Public Class UC_Passo_Ligacao_Visita
     End Property
 
     ''' <summary>
-    ''' Any step type other than Ligacao, not just Visita, uses the visit detail. It needs Tela_Pai
+    ''' Any step type other than Ligacao_Telefonica, not just Visita, uses the visit detail. It needs Tela_Pai
     ''' and _Tipo, which the constructor sets first.
     ''' </summary>
     Public ReadOnly Property Controlador_Tela As Classe_Cobranca_Manutencao_Passo_Ligacao_Visita
         Get
-            If _Tipo = Enumerador.Financeiro.Passos_Cobranca.Ligacao Then
+            If _Tipo = Enumerador.Financeiro.Passos_Cobranca.Ligacao_Telefonica Then
                 Return Tela_Pai.Controlador.Detalhe_Passo_Ligacao
             Else
                 Return Tela_Pai.Controlador.Detalhe_Passo_Visita
