@@ -163,13 +163,14 @@ Public Class Serie_Item_Testes
     ''' <summary>
     ''' A written sale and a written purchase read again, their item 11 effected with the ESTOQUE button (Estoque_Det), undone
     ''' on the same screen (Desefetivar) and effected again: each step writes the item's count (4, 0, 4), its serial number's
-    ''' and its movement's, as after the movement is read again.
+    ''' and its movement's, as after the movement is read again; the movement undone before is no longer marked so, nor its search row.
     ''' </summary>
     <Fact>
     Public Sub Estoque_Do_Botao_Desfeito_E_Refeito_Na_Mesma_Tela_E_Gravado()
         For Each Entrada In {False, True}
             Dim Linhas As New Dictionary(Of String, IEnumerable) From {
-                {"Movimento", {New Movimento With {.Ordem = 5, .Sequencia = 101, .Ordem_Filial = 3, .Entrada_Saida = If(Entrada, "E", "S")}}},
+                {"Movimento", {New Movimento With {.Ordem = 5, .Sequencia = 101, .Ordem_Filial = 3, .Entrada_Saida = If(Entrada, "E", "S"), .Desefetivado_Estoque = True}}},
+                {"View_Movimento_Pesquisa", {New View_Movimento_Pesquisa With {.Ordem = 5, .Ordem_Movimento = 5, .Desefetivado = True}}},
                 {"View_Movimento_Prod_Serv", {New View_Movimento_Prod_Serv With {.Ordem = 11, .Ordem_Movimento = 5, .Ordem_Prod_Serv = 5, .Quantidade = 4D}}},
                 {"View_Movimento_Prod_Serv_Serie", {New View_Movimento_Prod_Serv_Serie With {.Ordem = 31, .Ordem_Movimento = 5, .Ordem_Movimento_Prod_Serv = 11, .Ordem_Prod_Serv = 5, .Ordem_Prod_Serv_Serie = 7, .Serie = "S1"}}}}
             Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
@@ -187,6 +188,8 @@ Public Class Serie_Item_Testes
             Assert.Equal(New Object() {4D, 0D, 4D}, Escritos("View_Movimento_Prod_Serv", "Estoque_Efetivado"))
             Assert.Equal(New Object() {1D, 0D, 1D}, Escritos("View_Movimento_Prod_Serv_Serie", "Estoque_Efetivado"))
             Assert.Equal(New Object() {True, False, True}, Escritos("Movimento", "Efetivado_Estoque"))
+            Assert.Equal(False, Escritos("Movimento", "Desefetivado_Estoque").Last())
+            Assert.Equal(False, Escritos("View_Movimento_Pesquisa", "Desefetivado").Last())
         Next
     End Sub
 

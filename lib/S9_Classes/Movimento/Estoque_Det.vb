@@ -21,8 +21,8 @@ Public Class Estoque_Det
 
     ''' <summary>
     ''' Writes the item's stock effect with its lots and serial numbers marked as a movement's save marks them
-    ''' (Controlador_Itens.Marcar_Lotes_Series), and marks its movement's stock effected (Efetivado_Estoque), on its search
-    ''' row too (View_Movimento_Pesquisa, which the searches and the cashier's list read); an item not yet written is written
+    ''' (Controlador_Itens.Marcar_Lotes_Series), and marks its movement's stock effected (Efetivado_Estoque) and no longer
+    ''' undone (Desefetivado_Estoque), on its search row too (View_Movimento_Pesquisa, which the searches and the cashier's list read); an item not yet written is written
     ''' with its movement. The rows the screen's context holds take what was written, as stored and as current, so the
     ''' screen's next save (an undo, an edit) writes from what the database holds.
     ''' </summary>
@@ -30,7 +30,7 @@ Public Class Estoque_Det
         Dim Linha_Item = _Item.Linha_Banco_Dados
         Linha_Item.Estoque_Efetivado = Linha_Item.Quantidade
         If Linha_Item.Ordem = 0 Then
-            _Movimento.Linha.Efetivado_Estoque = True
+            _Movimento.Linha.Efetivado_Estoque = True : _Movimento.Linha.Desefetivado_Estoque = False
             _Movimento.Gravar()
             Exit Sub
         End If
@@ -42,9 +42,9 @@ Public Class Estoque_Det
             Gravado.Estoque_Efetivado = Linha_Item.Quantidade
             Dim Ordem_Movimento = Gravado.Ordem_Movimento
             Dim Movimento = Contexto.Set(Of Movimento)().FirstOrDefault(Function(M) M.Ordem = Ordem_Movimento)
-            If Movimento IsNot Nothing Then Movimento.Efetivado_Estoque = True
+            If Movimento IsNot Nothing Then Movimento.Efetivado_Estoque = True : Movimento.Desefetivado_Estoque = False
             Dim Pesquisa = Contexto.Set(Of View_Movimento_Pesquisa)().Find(Ordem_Movimento)
-            If Pesquisa IsNot Nothing Then Pesquisa.Estoque_Efetivado = True
+            If Pesquisa IsNot Nothing Then Pesquisa.Estoque_Efetivado = True : Pesquisa.Desefetivado = _Movimento.Linha.Desefetivado_Financeiro
             _Movimento.Controlador_Itens.Marcar_Lotes_Series(Contexto, {Gravado})
             Contexto.ChangeTracker.DetectChanges()
             Dim Escritos = DirectCast(Contexto, IObjectContextAdapter).ObjectContext.ObjectStateManager.GetObjectStateEntries(EntityState.Modified).
@@ -60,7 +60,7 @@ Public Class Estoque_Det
                 Next
             Next
         End Using
-        _Movimento.Linha.Efetivado_Estoque = True
+        _Movimento.Linha.Efetivado_Estoque = True : _Movimento.Linha.Desefetivado_Estoque = False
         _Movimento.Movimento_Alterado = Alterado
     End Sub
 
