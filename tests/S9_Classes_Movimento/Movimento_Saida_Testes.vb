@@ -853,7 +853,8 @@ Public Class Movimento_Saida_Testes
                 Dim Venda = Venda_Com_Serie("S-001")
                 Venda.Adiciona_Prod_Serv(False)
                 Assert.Equal(11, Assert.Single(Assert.Single(Venda.Controlador_Itens.Lista_Sem_Excluidos).Controlador_Movimento_Item_Serie.Lista).Ordem_Prod_Serv_Serie)
-            End Sub, New Dictionary(Of String, IEnumerable) From {{"Prod_Serv_Serie", {New Prod_Serv_Serie With {.Ordem = 11, .Ordem_Prod_Serv = 9, .Serie = "S-001", .Disponivel = True}}}})
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Prod_Serv_Serie", {New Prod_Serv_Serie With {.Ordem = 11, .Ordem_Prod_Serv = 9, .Serie = "S-001", .Disponivel = True}}},
+                                                                  {"View_Prod_Serv_Series", {New View_Prod_Serv_Series With {.Ordem = 11, .Ordem_Prod_Serv = 9, .Ordem_Filial = 3, .Serie = "S-001"}}}})
         Consultas_Traduzidas_Testes.Servidor(
             Sub()
                 Dim Venda = Venda_Com_Serie("S-009")

@@ -99,6 +99,7 @@ Public Class Transferencia_Testes
                 Assert.Equal(11, Assert.Single(Itens(1).Linha_Banco_Dados.NView_Movimento_Prod_Serv_Serie).Ordem_Prod_Serv_Serie)
             End Sub, New Dictionary(Of String, IEnumerable) From {{"Prod_Serv_Lote", {New S9_Classe_Dados.Prod_Serv_Lote With {.Ordem = 21, .Ordem_Prod_Serv = 9, .Lote = "LOT1", .Quantidade = 10D}}},
                                                                   {"Prod_Serv_Serie", {New S9_Classe_Dados.Prod_Serv_Serie With {.Ordem = 11, .Ordem_Prod_Serv = 8, .Serie = "SER1", .Disponivel = True}}},
+                                                                  {"View_Prod_Serv_Series", {New S9_Classe_Dados.View_Prod_Serv_Series With {.Ordem = 11, .Ordem_Prod_Serv = 8, .Ordem_Filial = 3, .Serie = "SER1"}}},
                                                                   {"Movimento", {New S9_Classe_Dados.Movimento With {.Ordem = 1, .Ordem_Filial = 3, .Entrada_Saida = "S"}}},
                                                                   {"View_Movimento_Prod_Serv", {New S9_Classe_Dados.View_Movimento_Prod_Serv With {.Ordem = 31, .Ordem_Movimento = 1, .Numero_Linha = 1},
                                                                                                 New S9_Classe_Dados.View_Movimento_Prod_Serv With {.Ordem = 32, .Ordem_Movimento = 1, .Numero_Linha = 2}}},

@@ -64,7 +64,8 @@ Public Class Classe_Movimento_Item_Serie
     ''' <summary>
     ''' Makes the typed text the serial number being entered and looks it up among the product's serial
     ''' numbers: an entry brings in one the product does not have yet; an exit takes one the product has
-    ''' available (its key is kept). True when the serial number fits.
+    ''' available in the stock of the current branch, as the serial search lists them (View_Prod_Serv_Series: effected
+    ''' movements only); its key is kept. True when the serial number fits.
     ''' </summary>
     Public Function Localiza(Texto As String, Tela_Entrada As Boolean) As Boolean
         Dim Serie = If(Texto, "").Trim
@@ -76,6 +77,8 @@ Public Class Classe_Movimento_Item_Serie
         Dim Existente As Prod_Serv_Serie
         Using Contexto As New S9DbContext(S9DbContext.Conexao)
             Existente = Contexto.Set(Of Prod_Serv_Serie)().FirstOrDefault(Function(S) S.Ordem_Prod_Serv = Ordem_Prod_Serv AndAlso S.Serie = Serie)
+            Dim Ordem_Serie = If(Existente Is Nothing, 0, Existente.Ordem), Filial = CInt(S9_Ambiente.Ambiente.Filial_Atual.Instancia.Ordem)
+            If Not Tela_Entrada AndAlso Ordem_Serie <> 0 AndAlso Not Contexto.Set(Of View_Prod_Serv_Series)().Where(Function(V) V.Ordem = Ordem_Serie AndAlso V.Ordem_Filial = Filial).Select(Function(V) V.Ordem).ToList().Any() Then Existente = Nothing
         End Using
         Return Serie_Serve(Existente, Tela_Entrada)
     End Function
