@@ -60,6 +60,48 @@ Public Class Expedicao_Testes
     End Sub
 
     ''' <summary>
+    ''' Sale 101, effected, its operation asking for serial numbers and lots at the expedition: serial product 3001 x 1 and lot
+    ''' product 2001 x 2. On 3001's panel S-3, not in the branch's stock, is refused; once in stock it is added; on 2001's panel
+    ''' L1 x 2; both checked and written: the rows are written with their items, counting in the stock (L1 takes 2), and S-3
+    ''' is taken.
+    ''' </summary>
+    <Fact>
+    Public Sub Series_E_Lotes_Dos_Paineis_Sao_Gravados_Com_A_Expedicao()
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {
+            {"Movimento", {New Movimento With {.Ordem = 1, .Sequencia = 101, .Ordem_Filial = 3, .Entrada_Saida = "S", .Efetivado_Estoque = True}}},
+            {"View_Movimento_Pesquisa", {New View_Movimento_Pesquisa With {.Ordem = 1, .Ordem_Movimento = 1, .Ordem_Operacao = 4}}},
+            {"Operacoes", {New Operacoes With {.Ordem = 4, .Entrada_Saida = "S", .Series_Tela_Expedicao = True, .Lotes_Tela_Expedicao = True}}},
+            {"View_Movimento_Prod_Serv", {New View_Movimento_Prod_Serv With {.Ordem = 12, .Ordem_Movimento = 1, .Numero_Linha = 1, .Codigo = "2001", .Tipo = "L", .Ordem_Prod_Serv = 6, .Quantidade = 2D, .Estoque_Efetivado = 2D},
+                                          New View_Movimento_Prod_Serv With {.Ordem = 13, .Ordem_Movimento = 1, .Numero_Linha = 2, .Codigo = "3001", .Tipo = "S", .Ordem_Prod_Serv = 7, .Quantidade = 1D, .Estoque_Efetivado = 1D}}},
+            {"Prod_Serv_Lote", {New Prod_Serv_Lote With {.Ordem = 21, .Ordem_Prod_Serv = 6, .Lote = "L1"}}},
+            {"Prod_Serv_Serie", {New Prod_Serv_Serie With {.Ordem = 31, .Ordem_Prod_Serv = 7, .Serie = "S-3", .Disponivel = True}}}}
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Expedicao As New Classe_Movimento_Expedicao
+                Expedicao.Controlador_Movimento.Carregar_Movimento_Completo(101).Wait()
+                Dim Lote = Expedicao.Controlador_Movimento.Controlador_Itens.Lista(0), Serie = Expedicao.Controlador_Movimento.Controlador_Itens.Lista(1)
+                Serie.Controlador_Movimento_Item_Serie.Localiza("S-3", False)
+                Assert.Equal("Série", Assert.Throws(Of Campo_Incorreto)(Sub() Serie.Controlador_Movimento_Item_Serie.Gravar_Linha()).Nome_Campo)
+                Linhas.Add("View_Prod_Serv_Series", {New View_Prod_Serv_Series With {.Ordem = 31, .Ordem_Prod_Serv = 7, .Ordem_Filial = 3, .Serie = "S-3"}})
+                Serie.Controlador_Movimento_Item_Serie.Localiza("S-3", False)
+                Serie.Controlador_Movimento_Item_Serie.Gravar_Linha()
+                Lote.Controlador_Movimento_Item_Lote.Linha.Lote = "L1"
+                Lote.Controlador_Movimento_Item_Lote.Linha.Quantidade_Itens = 2D
+                Lote.Controlador_Movimento_Item_Lote.Gravar_Linha()
+                For Each Item In {Lote, Serie}
+                    Item.Linha_Banco_Dados.Qtde_Conferir = Item.Linha_Banco_Dados.Quantidade
+                    Expedicao.Confirmar_Item_Conferencia(Item)
+                Next
+                Expedicao.Confirmar_Item_Conferencia().Wait()
+                Assert.Equal("", Expedicao.Mensagem_Erro)
+            End Sub, Linhas)
+        Dim Lote_Gravado = Servidor.Inserida("View_Movimento_Prod_Serv_Lote"), Serie_Gravada = Servidor.Inserida("View_Movimento_Prod_Serv_Serie")
+        Assert.Equal(New Object() {12, 21, 2D}, {Lote_Gravado("Ordem_Movimento_Prod_Serv"), Lote_Gravado("Ordem_Prod_Serv_Lote"), Lote_Gravado("Estoque_Efetivado")})
+        Assert.Equal(New Object() {13, 31, 1D}, {Serie_Gravada("Ordem_Movimento_Prod_Serv"), Serie_Gravada("Ordem_Prod_Serv_Serie"), Serie_Gravada("Estoque_Efetivado")})
+        Assert.Equal(False, Servidor.Atualizada("Prod_Serv_Serie")("@0"))
+    End Sub
+
+    ''' <summary>
     ''' Sale 101: 1001 x 2, lot product 2001 x 3 and serial product 3001 x 2 (S-1, S-2). "Conferir" on 3001 opens its serial
     ''' panel, which gathers the other items' serial numbers apart: 3001 keeps S-1 and S-2. By product, 2001 is read; in the
     ''' reader mode S-9 is refused for 3001. Each time the grade code 5000 is typed over the current line (the box gives it

@@ -115,6 +115,8 @@ Public Class Classe_Movimento_Expedicao
         If _Controlador_Movimento.Linha IsNot Nothing AndAlso _Controlador_Movimento.Linha.Ordem <> 0 Then
             For Each Item In Itens
                 _Qtde_Lida(Item) = If(Item.Linha_Banco_Dados.Conferido_Expedicao, Item.Linha_Banco_Dados.Quantidade, 0D)
+                ' The serial panel takes only a serial number the branch has available (Localiza), as the sale's does.
+                Item.Controlador_Movimento_Item_Serie.Verificar_Configuracao = True
             Next
             Dim Situacao = If(Itens.Any(Function(I) I.Linha_Banco_Dados.Conferido_Expedicao) AndAlso Not Itens.All(Function(I) I.Linha_Banco_Dados.Conferido_Expedicao),
                               S9_Ambiente.Enumerador.Movimento.Situacao_Expedicao.Conferido, S9_Ambiente.Enumerador.Movimento.Situacao_Expedicao.Pendente)
@@ -216,28 +218,42 @@ Public Class Classe_Movimento_Expedicao
     Public Property Mensagem_Erro As String = ""
 
     ''' <summary>
-    ''' Writes the expedition of the sale: the items checked keep it, and the sale with every item checked is
-    ''' released (Liberado), then the screen is left for the next sale. A failure is kept in Mensagem_Erro.
+    ''' Writes the expedition of the sale: the items checked keep it, with the lots and serial numbers their panels gave
+    ''' them, marked as a movement's save marks them (Marcar_Lotes_Series: they count in the stock, a serial number is
+    ''' taken), and the sale with every item checked is released (Liberado), then the screen is left for the next sale.
+    ''' The rows written are the screen's as written. A failure is kept in Mensagem_Erro.
     ''' </summary>
     Public Function Confirmar_Item_Conferencia() As Task
         Dim Movimento_Atual = _Controlador_Movimento.Linha
         If Movimento_Atual Is Nothing OrElse Movimento_Atual.Ordem = 0 Then Return Task.CompletedTask
         Dim Ordem_Movimento = Movimento_Atual.Ordem
-        Dim Conferidos = Itens_Produtos().Where(Function(I) I.Linha_Banco_Dados.Conferido_Expedicao).Select(Function(I) I.Linha_Banco_Dados.Ordem).ToList()
+        Dim Itens_Conferidos = Itens_Produtos().Select(Function(I) I.Linha_Banco_Dados).Where(Function(I) I.Conferido_Expedicao).ToList()
+        Dim Conferidos = Itens_Conferidos.Select(Function(I) I.Ordem).ToList()
         Dim Todos = Itens_Produtos().All(Function(I) I.Linha_Banco_Dados.Conferido_Expedicao)
         Dim Contexto_Chamador = Threading.SynchronizationContext.Current
         Return Task.Run(Sub()
                             Try
+                                Dim Novos As New List(Of Object)
                                 Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
-                                    For Each Linha_Item In Contexto.Set(Of View_Movimento_Prod_Serv)().Where(Function(I) I.Ordem_Movimento = Ordem_Movimento).ToList()
+                                    _Controlador_Movimento.Controlador_Itens.Registrar_Lotes_Series(Contexto, Ordem_Movimento)
+                                    Dim Gravados = Contexto.Set(Of View_Movimento_Prod_Serv)().Where(Function(I) I.Ordem_Movimento = Ordem_Movimento).ToList()
+                                    For Each Linha_Item In Gravados
                                         Linha_Item.Conferido_Expedicao = Conferidos.Contains(Linha_Item.Ordem)
+                                        Dim Tela = Itens_Conferidos.FirstOrDefault(Function(I) I.Ordem = Linha_Item.Ordem)
+                                        If Tela Is Nothing Then Continue For
+                                        For Each Lote In Tela.NView_Movimento_Prod_Serv_Lote.Where(Function(L) L.Ordem = 0).ToList() : Linha_Item.NView_Movimento_Prod_Serv_Lote.Add(Lote) : Novos.Add(Lote) : Next
+                                        For Each Serie In Tela.NView_Movimento_Prod_Serv_Serie.Where(Function(S) S.Ordem = 0).ToList() : Linha_Item.NView_Movimento_Prod_Serv_Serie.Add(Serie) : Novos.Add(Serie) : Next
                                     Next
+                                    _Controlador_Movimento.Controlador_Itens.Marcar_Lotes_Series(Contexto, Gravados)
                                     Dim Linha_Movimento = Contexto.Set(Of S9_Classe_Dados.Movimento)().FirstOrDefault(Function(M) M.Ordem = Ordem_Movimento)
                                     If Linha_Movimento IsNot Nothing AndAlso Todos Then
                                         Linha_Movimento.Situacao_Expedicao = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Movimento.Situacao_Expedicao.Liberado))
                                     End If
                                     Contexto.SaveChanges()
                                 End Using
+                                For Each Novo In Novos
+                                    _Controlador_Movimento.Contexto_Linha.Entry(Novo).State = System.Data.Entity.EntityState.Unchanged
+                                Next
                                 Mensagem_Erro = ""
                                 If Todos Then
                                     If Contexto_Chamador Is Nothing Then Limpar_Movimento() Else Contexto_Chamador.Send(Sub(Estado) Limpar_Movimento(), Nothing)

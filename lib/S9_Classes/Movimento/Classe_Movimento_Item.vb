@@ -444,7 +444,7 @@ Public MustInherit Class Classe_Movimento_Item
     ''' Prod_Serv_Serie: the product's one of the text typed); on an entry, one the product has not yet is registered first (a
     ''' serial number as available), so the lot and serial searches, the stock and the reports find them.
     ''' </summary>
-    Private Sub Registrar_Lotes_Series(Contexto As S9DbContext, Ordem_Movimento As Integer)
+    Friend Sub Registrar_Lotes_Series(Contexto As S9DbContext, Ordem_Movimento As Integer)
         Dim Entrada = Movimento_De_Entrada
         Dim Lotes As New Dictionary(Of View_Movimento_Prod_Serv_Lote, Prod_Serv_Lote)
         Dim Series As New Dictionary(Of View_Movimento_Prod_Serv_Serie, Prod_Serv_Serie)
