@@ -107,7 +107,7 @@ Partial Public Class S9DbContext
     ''' </summary>
     Public Shared ReadOnly Property Visoes As String() = {
         "CREATE VIEW View_Financeiro_Contas_Busca AS SELECT C.Ordem, C.Cartao_Numero, C.Cheque_Numero, F.Cidade_Cob AS Cidade_Cli_For_Cob, C.Codigo_Administradoras_Cartao, " &
-            "C.Codigo_Cliente, C.Codigo_Tipo_Conta, C.Data_Emissao, C.Data_Vencimento, C.Descricao, C.Ordem_Caixa, C.Ordem_Cli_For, C.Ordem_Financeiro_Relacao, " &
+            "F.Codigo AS Codigo_Cliente, C.Codigo_Tipo_Conta, C.Data_Emissao, C.Data_Vencimento, C.Descricao, C.Ordem_Caixa, C.Ordem_Cli_For, C.Ordem_Financeiro_Relacao, " &
             "C.Ordem_Fornecedor_Custodia_Desconto, C.Ordem_Lancamento_Bancario, C.Ordem_Renegociado_Agrupado, C.Pagar_Receber, C.Situacao, C.Tag, C.Tela_Origem, C.Tipo, " &
             "C.Tipo_Conta, C.Tipo_Recebido_Pago, C.Valor_Base, C.Valor_Taxa, C.Valor_Total, C.Valor_Total_Cobrado, C.Valor_Juros, C.Ordem_Conta_Bancaria " &
             "FROM Financeiro_Contas C LEFT JOIN Cli_For F ON F.Ordem = C.Ordem_Cli_For",

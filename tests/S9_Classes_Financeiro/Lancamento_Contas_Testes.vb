@@ -46,6 +46,14 @@ Public Class Lancamento_Contas_Testes
         Assert.Equal(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Tipos_De_Conta_Grupo.Padrao), Grupo(Tipos_Conta.Carteira))
     End Sub
 
+    ''' <summary>The lists' "Cliente" column shows the code of the account's customer or supplier, which no account stores itself.</summary>
+    <Fact>
+    Public Sub Busca_Das_Contas_Mostra_O_Codigo_Do_Cliente_Ou_Fornecedor()
+        Dim Visao = S9DbContext.Visoes.Single(Function(V) V.StartsWith("CREATE VIEW View_Financeiro_Contas_Busca "))
+        Assert.Contains("F.Codigo AS Codigo_Cliente,", Visao)
+        Assert.Contains("LEFT JOIN Cli_For F ON F.Ordem = C.Ordem_Cli_For", Visao)
+    End Sub
+
     ''' <summary>
     ''' The kind boxes of the entry's general tab write the account's kinds (Tipo, Tipo_Conta), from the kinds the
     ''' controller lists; an account typed with any of them is found by the payment screens' search of every kind.
