@@ -23,7 +23,7 @@ Public Class Caixa_Relatorio_Testes
         Assert.Equal(100D, Saldo_Anterior)
         Assert.Equal({45D, 10D}, Por_Dia.Select(Function(L) L.Entradas))
         Assert.Equal({20D, 0D}, Por_Dia.Select(Function(L) L.Saidas))
-        Assert.Equal({30D, 0D}, Por_Dia.Select(Function(L) L.Outros))
+        Assert.Equal({35D, 0D}, Por_Dia.Select(Function(L) L.Outros))
         Assert.Equal({125D, 135D}, Por_Dia.Select(Function(L) L.Saldo))
 
         Dim Cada_Um = Classe_Caixa_Relatorio.Montar_Linhas(Recebimentos, New Date(2026, 3, 2), New Date(2026, 3, 3), False, Saldo_Anterior)

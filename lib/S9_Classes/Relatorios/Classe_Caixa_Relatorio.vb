@@ -139,7 +139,7 @@ Public Class Classe_Caixa_Relatorio
                 Linhas.Add(Linha)
             End If
             If Valor >= 0 Then Linha.Entradas += Valor Else Linha.Saidas -= Valor
-            Linha.Outros += Sinal(R) * (R.Valor_Total - R.Dinheiro_Valor)
+            Linha.Outros += Sinal(R) * R.Valor_Total - Valor
             Linha.Saldo = Saldo
         Next
         Return Linhas
