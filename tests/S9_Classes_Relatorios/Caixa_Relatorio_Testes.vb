@@ -31,4 +31,21 @@ Public Class Caixa_Relatorio_Testes
         Assert.Equal({145D, 125D}, Cada_Um.Select(Function(L) L.Saldo))
     End Sub
 
+    ''' <summary>The register typed is looked up among the registers of the branch chosen, again when the branch changes.</summary>
+    <Fact>
+    Public Sub Caixa_E_Procurado_Entre_Os_Da_Filial_Escolhida()
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Relatorio As New Classe_Caixa_Relatorio
+                Relatorio.Detalhe_Filial.Desabilita_Buscas = True
+                Relatorio.Detalhe_Filial.Valor_Salvar = 1
+                Relatorio.Detalhe_Caixa.Valor_Chave = "1"
+                Relatorio.Detalhe_Filial.Valor_Salvar = 2
+            End Sub)
+        Dim Buscas = Enumerable.Range(0, Servidor.Comandos.Count).Where(Function(I) Servidor.Comandos(I).Contains("[dbo].[Caixas]")).ToList()
+        Assert.Equal(2, Buscas.Count)
+        Assert.All(Buscas, Sub(I) Assert.Contains("[Ordem_Filial] = ", Servidor.Comandos(I)))
+        Assert.Contains(CObj(2), Servidor.Valores(Buscas(1)).Values)
+    End Sub
+
 End Class

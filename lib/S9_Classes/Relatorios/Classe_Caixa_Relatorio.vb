@@ -22,6 +22,13 @@ Public Class Classe_Caixa_Relatorio
 
     Public Sub New()
         MyBase.New(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+        ' The register is one of the branch chosen: its code is looked up again among the branch's registers.
+        AddHandler Detalhe_Filial.Valor_SalvarChanged, Sub()
+                                                           Dim Filial = Ordem(Detalhe_Filial), Codigo = Detalhe_Caixa.Valor_Chave
+                                                           Detalhe_Caixa.Filtro = Function(C) C.Ordem_Filial = Filial
+                                                           Detalhe_Caixa.Valor_Chave = Nothing
+                                                           Detalhe_Caixa.Valor_Chave = Codigo
+                                                       End Sub
     End Sub
 
     Public ReadOnly Property Detalhe_Filial As New Detalhes_Sub_Tabela(Of Filiais)(Ambiente.Banco_Dados.Conexao_Shop9, "Codigo", "Nome", "Ordem")
