@@ -251,6 +251,11 @@ Public _
 
 #Region "Gravacao"
 
+    ''' <summary>The click and F2 write the installments listed; the button shows it saved only when they were written.</summary>
+    Private Sub B_Gravar_Valida_Gravacao(sender As Object, e As Valida_GravacaoEventArgs) Handles B_Gravar.Valida_Gravacao
+        e.Ocorreu_Erro = Not Controlador.Gravar_Lista()
+    End Sub
+
     Private Sub B_Apagar_Parcela_Click(ByVal sender As Object, ByVal e As RoutedEventArgs) _
         Handles B_Apagar_Parcela.Click
 

@@ -10,7 +10,7 @@ Imports S9_Utilitarios_Dados
 ''' to Lista the installments of the branch, supplier, plan of accounts (level 3) and cost center chosen: Valor is the
 ''' whole value split over Qtde_Parcelas (Tipo_Valor 0, the cents left in the last one) or the value of each one
 ''' (Tipo_Valor 1); the first is due on Vencimento_Inicial and the others each month on the day Dia_Prox_Venc (0: the
-''' first one's day; Tipo_Vencimento 0) or every Dia_Prox_Venc days (Tipo_Vencimento 1). Gravar writes Lista as open
+''' first one's day; Tipo_Vencimento 0) or every Dia_Prox_Venc days (Tipo_Vencimento 1). Gravar_Lista writes Lista as open
 ''' payable accounts of one group (Ordem_Pai: the first one). A step refused says why in Mensagem.
 ''' </summary>
 Public Class Classe_Financeiro_Contas_Lancamento_Geracao_Pagar_v2
@@ -23,7 +23,6 @@ Public Class Classe_Financeiro_Contas_Lancamento_Geracao_Pagar_v2
 
     Public ReadOnly Property Lista As New ObservableCollection(Of Financeiro_Contas)
     Public ReadOnly Property Gerar_Parcelas As Comando
-    Public ReadOnly Property Gravar As Comando
 
     Private _Descricao As String = ""
     Private _Nota As String = ""
@@ -39,7 +38,6 @@ Public Class Classe_Financeiro_Contas_Lancamento_Geracao_Pagar_v2
 
     Public Sub New()
         Gerar_Parcelas = New Comando(AddressOf Gerar)
-        Gravar = New Comando(AddressOf Gravar_Lista, Function() Lista.Count > 0)
         AddHandler Lista.CollectionChanged, Sub()
                                                 Envia_Propriedade_Alterada(NameOf(Qtde_Total))
                                                 Envia_Propriedade_Alterada(NameOf(Valor_Total))
@@ -233,12 +231,9 @@ Public Class Classe_Financeiro_Contas_Lancamento_Geracao_Pagar_v2
         Mensagem = ""
     End Sub
 
-    ''' <summary>Writes the installments of Lista as one group of open payables and clears the list.</summary>
-    Private Sub Gravar_Lista()
-        If Lista.Count = 0 Then
-            Recusar("Gere as parcelas antes de gravar.")
-            Exit Sub
-        End If
+    ''' <summary>Writes the installments of Lista as one group of open payables and clears the list; False when nothing was written.</summary>
+    Public Function Gravar_Lista() As Boolean
+        If Lista.Count = 0 Then Return Recusar("Gere as parcelas antes de gravar.")
         Try
             Using Contexto = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
                 Using Transacao = Contexto.Database.BeginTransaction()
@@ -256,12 +251,12 @@ Public Class Classe_Financeiro_Contas_Lancamento_Geracao_Pagar_v2
                 End Using
             End Using
         Catch ex As Exception
-            Recusar(ex.Message)
-            Exit Sub
+            Return Recusar(ex.Message)
         End Try
         Mensagem = Lista.Count & " parcela(s) gravada(s)."
         Lista.Clear()
-    End Sub
+        Return True
+    End Function
 
     Public Sub Remove_Itens_Lista(Itens As IEnumerable(Of Financeiro_Contas))
         For Each Conta In Itens.ToList()
