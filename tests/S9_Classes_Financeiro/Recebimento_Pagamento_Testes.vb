@@ -300,6 +300,24 @@ Public Class Recebimento_Pagamento_Testes
     End Sub
 
     ''' <summary>
+    ''' A sale put on the tab account makes the tab entry of the sale, with its sellers and number, as the tab accounts
+    ''' report filters and shows it.
+    ''' </summary>
+    <Fact>
+    Public Sub Venda_Na_Conta_Caderno_Lanca_Com_Os_Vendedores_E_A_Sequencia_Da_Venda()
+        Dim Venda As New Movimento With {.Ordem = 5, .Sequencia = 5, .Ordem_Cli_For = 9, .Ordem_Filial = 1, .Ordem_Vendedor1 = 2, .Ordem_Vendedor2 = 3}
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Formas As New Classe_Formas_Recebimento_Pagamento_v2(Pagar_Receber.Receber, Tela_De_Origem.Movimento, 9, 1)
+                Formas.Linha.Ordem_Movimento = 5
+                Formas.Linha.Conta_Caderno_Valor = 150D
+                Formas.Gravar_Linha()
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Movimento", {Venda}}})
+        Dim Caderno = Servidor.Inserida("View_Financeiro_Contas_Busca_Conta_Caderno")
+        Assert.Equal({CObj(2), 3, 5, "5"}, {Caderno("Ordem_Vendedor1"), Caderno("Ordem_Vendedor2"), Caderno("Ordem_Movimento"), Caderno("Codigo_Sequencia")})
+    End Sub
+
+    ''' <summary>
     ''' Accounts paid in new installments are renegotiated: the installments are of the person of the accounts paid (the
     ''' settlement names none) and make one group with them, the first installment's; a cheque of the settlement does not.
     ''' </summary>

@@ -273,14 +273,16 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
     ''' The settlement's tab-account amount (Conta_Caderno_Valor) put on the tab account of Ordem_Cli_For to be settled
     ''' later, an open entry of the value checked and filled as the tab entries are (Classe_Financeiro_Conta_Caderno_v2.Preencher_Linha):
     ''' in a receipt a purchase (Saida) the customer owes, in a payment the mirror, a return (Entrada) the company owes the
-    ''' supplier. Nothing when the tab account was not used.
+    ''' supplier; a sale's (Movimento) carries the sale and its sellers (the settlement's when it names them). Nothing when
+    ''' the tab account was not used.
     ''' </summary>
     Public Shared Function Lancamento_Conta_Caderno(Formas As Classe_Formas_Recebimento_Pagamento_v2, Ordem_Cli_For As Integer, Ordem_Filial As Integer,
-                                                    Data As Date, Descricao As String) As View_Financeiro_Contas_Busca_Conta_Caderno
+                                                    Data As Date, Descricao As String, Optional Movimento As Movimento = Nothing) As View_Financeiro_Contas_Busca_Conta_Caderno
         If Formas.Linha.Conta_Caderno_Valor <= 0 Then Return Nothing
         Dim Lancamento As New View_Financeiro_Contas_Busca_Conta_Caderno With {
             .Data_Emissao = Data, .Descricao = Descricao, .Valor_Base = Formas.Linha.Conta_Caderno_Valor, .Situacao = Classe_Financeiro_Contas_Filtros_v2.Codigo(Situacao_Conta.Em_Aberto)}
-        Classe_Financeiro_Conta_Caderno_v2.Preencher_Linha(Lancamento, Ordem_Filial, Ordem_Cli_For, Formas.Ordem_Vendedor1, Formas.Ordem_Vendedor2, 0, Nothing, 0, 0, 0, Nothing,
+        Classe_Financeiro_Conta_Caderno_v2.Preencher_Linha(Lancamento, Ordem_Filial, Ordem_Cli_For, If(Formas.Ordem_Vendedor1 <> 0, Formas.Ordem_Vendedor1, If(Movimento?.Ordem_Vendedor1, 0)),
+                                                           If(Formas.Ordem_Vendedor2 <> 0, Formas.Ordem_Vendedor2, If(Movimento?.Ordem_Vendedor2, 0)), If(Movimento?.Ordem, 0), Movimento?.Sequencia.ToString(), 0, 0, 0, Nothing,
                                                            If(Formas.Tipo_Recebimento_Pagamento = Pagar_Receber.Pagar, S9_Ambiente.Enumerador.Tipo_Operacao.Entrada, S9_Ambiente.Enumerador.Tipo_Operacao.Saida))
         Return Lancamento
     End Function

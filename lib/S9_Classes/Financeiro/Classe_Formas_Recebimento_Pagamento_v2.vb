@@ -721,7 +721,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
                         Contexto.SaveChanges()
                     End If
                     Gravar_Lancamentos(Contexto, If(_Linha.Ordem_Cli_For <> 0, _Linha.Ordem_Cli_For, Movimento_Linha.Ordem_Cli_For), Movimento_Linha.Ordem_Filial, If(_Linha.Data, Date.Today),
-                                       If(Descricao_Contas, "Movimento " & Movimento_Linha.Sequencia))
+                                       If(Descricao_Contas, "Movimento " & Movimento_Linha.Sequencia), Movimento_Linha)
                     Ordem_Financeiro = Movimento_Linha.Ordem_Financeiro
                 End If
                 Transacao.Commit()
@@ -736,10 +736,11 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     ''' customer/supplier Ordem_Cli_For of the branch Ordem_Filial on Data: the credit it used taken off the open credit
     ''' (Retirar_Credito_Usado, one entry per credit account touched), the change kept as credit and the exchange's credit
     ''' as credit accounts with their entries (Troco_Em_Credito, Credito_Da_Troca), the tab-account and bank-account amounts
-    ''' as entries (Lancamento_Conta_Caderno, Lancamento_Bancario). What an earlier writing of it wrote is reversed by the
+    ''' as entries (Lancamento_Conta_Caderno, Lancamento_Bancario; a sale's tab entry of the Movimento given). What an earlier writing of it wrote is reversed by the
     ''' caller before (Desfazer_Lancamentos; the credit accounts it made go with its open accounts).
     ''' </summary>
-    Public Sub Gravar_Lancamentos(Contexto As S9DbContext, Ordem_Cli_For As Integer, Ordem_Filial As Integer, Data As Date, Descricao As String)
+    Public Sub Gravar_Lancamentos(Contexto As S9DbContext, Ordem_Cli_For As Integer, Ordem_Filial As Integer, Data As Date, Descricao As String,
+                                  Optional Movimento As Movimento = Nothing)
         Dim Registro = _Linha.Ordem
         Dim Contas = Contexto.Set(Of Financeiro_Contas)()
         Dim Creditos = Contexto.Set(Of View_Financeiro_Credito)()
@@ -749,7 +750,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
         Dim Usados = Classe_Financeiro_Contas_Manutencao_v2.Retirar_Credito_Usado(Me, Contas, Creditos, Ordem_Cli_For, Ordem_Filial, Data, Descricao)
         Dim Contas_Credito = {Classe_Financeiro_Contas_Manutencao_v2.Troco_Em_Credito(Me, Ordem_Cli_For, Ordem_Filial, Data, Descricao),
                               Classe_Financeiro_Contas_Manutencao_v2.Credito_Da_Troca(Me, Ordem_Cli_For, Ordem_Filial, Data, Descricao)}.Where(Function(C) C IsNot Nothing).ToList()
-        Dim Caderno = Classe_Financeiro_Contas_Manutencao_v2.Lancamento_Conta_Caderno(Me, Ordem_Cli_For, Ordem_Filial, Data, Descricao)
+        Dim Caderno = Classe_Financeiro_Contas_Manutencao_v2.Lancamento_Conta_Caderno(Me, Ordem_Cli_For, Ordem_Filial, Data, Descricao, Movimento)
         Dim Bancario = Classe_Financeiro_Contas_Manutencao_v2.Lancamento_Bancario(Me, Ordem_Cli_For, Ordem_Filial, Data, Descricao, Tela_Origem)
         For Each Conta In Contas_Credito
             Conta.Ordem_Formas_Recebimento_Pagamento_Origem = Registro
