@@ -318,6 +318,35 @@ Public Class Recebimento_Pagamento_Testes
     End Sub
 
     ''' <summary>
+    ''' A partial settlement's new account of the rest falls due on the date typed on the partial panel, with the
+    ''' description typed there; the panel refuses a blank due date under its "Vencimento".
+    ''' </summary>
+    <Fact>
+    Public Sub Baixa_Parcial_Gera_A_Nova_Conta_Com_O_Vencimento_E_A_Descricao_Do_Painel()
+        Dim B = Credito(4, 200D, Pagar_Receber.Receber)
+        B.Ordem_Cli_For = 7
+        B.Descricao = "Conta B"
+        B.Data_Vencimento = Date.Today.AddDays(-30)
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Manutencao As New Classe_Financeiro_Contas_Manutencao_v2(Pagar_Receber.Receber, Tela_De_Origem.Manutencao_Contas)
+                Dim Formas = Manutencao.Formas_Recebimento_Pagamento
+                Formas.Insere_Conta_Forma_Pagamento({B})
+                Formas.Configuracoes.Permite_Recebimento_Parcial = True
+                Formas.Detalhe_Caixa.Desabilita_Buscas = True
+                Formas.Detalhe_Caixa.Valor_Salvar = 1
+                Formas.Linha.Dinheiro_Valor = 150D
+                Assert.Equal("Vencimento", Assert.Throws(Of Campo_Obrigatorio_Branco)(Sub() Formas.Validar_Tela_Parcial()).Nome_Campo)
+                Formas.Vencimento_Parcial = Date.Today.AddDays(30)
+                Formas.Descricao_Parcial = "Saldo conta B"
+                Formas.Validar_Tela_Parcial()
+                Assert.True(Manutencao.Receber({B}).Result)
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Financeiro_Contas", {B}}})
+        Dim Nova = Servidor.Inserida("Financeiro_Contas")
+        Assert.Equal({CObj(50D), Date.Today.AddDays(30), "Saldo conta B"}, {Nova("Valor_Total"), Nova("Data_Vencimento"), Nova("Descricao")})
+    End Sub
+
+    ''' <summary>
     ''' Accounts paid in new installments are renegotiated: the installments are of the person of the accounts paid (the
     ''' settlement names none) and make one group with them, the first installment's; a cheque of the settlement does not.
     ''' </summary>

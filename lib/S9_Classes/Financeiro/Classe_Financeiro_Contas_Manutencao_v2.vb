@@ -133,10 +133,11 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
                     Liquidadas.Add(Conta)
                     If Info.Valor_Restante > 0 Then
                         Restantes.Add(New Financeiro_Contas With {
-                            .Pagar_Receber = Conta.Pagar_Receber, .Tipo = Conta.Tipo, .Tipo_Conta = Conta.Tipo_Conta, .Descricao = Conta.Descricao,
+                            .Pagar_Receber = Conta.Pagar_Receber, .Tipo = Conta.Tipo, .Tipo_Conta = Conta.Tipo_Conta,
+                            .Descricao = If(String.IsNullOrWhiteSpace(Formas.Descricao_Parcial), Conta.Descricao, Formas.Descricao_Parcial),
                             .Ordem_Cli_For = Conta.Ordem_Cli_For, .Ordem_Filial = Conta.Ordem_Filial, .Ordem_Plano_Contas3 = Conta.Ordem_Plano_Contas3,
                             .Ordem_Centro_Custo = Conta.Ordem_Centro_Custo, .Ordem_Pai = Conta.Ordem_Pai, .Ordem_Financeiro_Relacao = Conta.Ordem,
-                            .Data_Emissao = Data, .Data_Vencimento = If(Conta.Data_Vencimento, Data), .Valor_Base = Info.Valor_Restante,
+                            .Data_Emissao = Data, .Data_Vencimento = If(Formas.Vencimento_Parcial, If(Conta.Data_Vencimento, Data)), .Valor_Base = Info.Valor_Restante,
                             .Valor_Total = Info.Valor_Restante, .Situacao = Aberto, .Tela_Origem = Classe_Financeiro_Contas_Filtros_v2.Codigo(Tela_Origem)})
                         Contas.Add(Restantes.Last())
                     End If

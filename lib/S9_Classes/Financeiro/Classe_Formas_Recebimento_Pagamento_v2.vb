@@ -66,6 +66,9 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     Public Property Transforma_Troco_Em_Credito As Boolean
     ''' <summary>The settlement was confirmed for less than the total, a new account being made of the rest.</summary>
     Public Property Gerou_Parcial As Boolean
+    ''' <summary>The due date and description of that new account (the partial panel's Vencimento and description).</summary>
+    Public Property Vencimento_Parcial As Date?
+    Public Property Descricao_Parcial As String
 
     ''' <summary>
     ''' What the accounts made by the settlement are described and credited with: the note or coupon number of the
@@ -665,10 +668,11 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
         Relatorio.Abrir1(Modelo, Titulo_Janela:="Cheques Repassados")
     End Sub
 
-    ''' <summary>Checks the partial settlement: something must have been paid and something must be missing.</summary>
+    ''' <summary>Checks the partial settlement: something must have been paid and something must be missing, the new account's due date given.</summary>
     Public Sub Validar_Tela_Parcial()
         If Valor_Pago_Recebido_Calculado <= 0 Then Throw New Campo_Obrigatorio_Branco("Valor")
         If Valor_Faltante <= 0 Then Throw New Campo_Incorreto("Valor", "Não há valor restante para gerar uma nova conta.")
+        If Vencimento_Parcial Is Nothing Then Throw New Campo_Obrigatorio_Branco("Vencimento")
     End Sub
 #End Region
 
