@@ -66,6 +66,9 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     Public Property Transforma_Troco_Em_Credito As Boolean
     ''' <summary>The settlement was confirmed for less than the total, a new account being made of the rest.</summary>
     Public Property Gerou_Parcial As Boolean
+    ''' <summary>The due date and description of that new account (the partial panel's Vencimento and description).</summary>
+    Public Property Vencimento_Parcial As Date?
+    Public Property Descricao_Parcial As String
 
     ''' <summary>
     ''' What the accounts made by the settlement are described and credited with: the note or coupon number of the
@@ -665,10 +668,11 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
         Relatorio.Abrir1(Modelo, Titulo_Janela:="Cheques Repassados")
     End Sub
 
-    ''' <summary>Checks the partial settlement: something must have been paid and something must be missing.</summary>
+    ''' <summary>Checks the partial settlement: something must have been paid and something must be missing, the new account's due date given.</summary>
     Public Sub Validar_Tela_Parcial()
         If Valor_Pago_Recebido_Calculado <= 0 Then Throw New Campo_Obrigatorio_Branco("Valor")
         If Valor_Faltante <= 0 Then Throw New Campo_Incorreto("Valor", "Não há valor restante para gerar uma nova conta.")
+        If Vencimento_Parcial Is Nothing Then Throw New Campo_Obrigatorio_Branco("Vencimento")
     End Sub
 #End Region
 
@@ -721,7 +725,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
                         Contexto.SaveChanges()
                     End If
                     Gravar_Lancamentos(Contexto, If(_Linha.Ordem_Cli_For <> 0, _Linha.Ordem_Cli_For, Movimento_Linha.Ordem_Cli_For), Movimento_Linha.Ordem_Filial, If(_Linha.Data, Date.Today),
-                                       If(Descricao_Contas, "Movimento " & Movimento_Linha.Sequencia))
+                                       If(Descricao_Contas, "Movimento " & Movimento_Linha.Sequencia), Movimento_Linha)
                     Ordem_Financeiro = Movimento_Linha.Ordem_Financeiro
                 End If
                 Transacao.Commit()
@@ -736,10 +740,11 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     ''' customer/supplier Ordem_Cli_For of the branch Ordem_Filial on Data: the credit it used taken off the open credit
     ''' (Retirar_Credito_Usado, one entry per credit account touched), the change kept as credit and the exchange's credit
     ''' as credit accounts with their entries (Troco_Em_Credito, Credito_Da_Troca), the tab-account and bank-account amounts
-    ''' as entries (Lancamento_Conta_Caderno, Lancamento_Bancario). What an earlier writing of it wrote is reversed by the
+    ''' as entries (Lancamento_Conta_Caderno, Lancamento_Bancario; a sale's tab entry of the Movimento given). What an earlier writing of it wrote is reversed by the
     ''' caller before (Desfazer_Lancamentos; the credit accounts it made go with its open accounts).
     ''' </summary>
-    Public Sub Gravar_Lancamentos(Contexto As S9DbContext, Ordem_Cli_For As Integer, Ordem_Filial As Integer, Data As Date, Descricao As String)
+    Public Sub Gravar_Lancamentos(Contexto As S9DbContext, Ordem_Cli_For As Integer, Ordem_Filial As Integer, Data As Date, Descricao As String,
+                                  Optional Movimento As Movimento = Nothing)
         Dim Registro = _Linha.Ordem
         Dim Contas = Contexto.Set(Of Financeiro_Contas)()
         Dim Creditos = Contexto.Set(Of View_Financeiro_Credito)()
@@ -749,7 +754,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
         Dim Usados = Classe_Financeiro_Contas_Manutencao_v2.Retirar_Credito_Usado(Me, Contas, Creditos, Ordem_Cli_For, Ordem_Filial, Data, Descricao)
         Dim Contas_Credito = {Classe_Financeiro_Contas_Manutencao_v2.Troco_Em_Credito(Me, Ordem_Cli_For, Ordem_Filial, Data, Descricao),
                               Classe_Financeiro_Contas_Manutencao_v2.Credito_Da_Troca(Me, Ordem_Cli_For, Ordem_Filial, Data, Descricao)}.Where(Function(C) C IsNot Nothing).ToList()
-        Dim Caderno = Classe_Financeiro_Contas_Manutencao_v2.Lancamento_Conta_Caderno(Me, Ordem_Cli_For, Ordem_Filial, Data, Descricao)
+        Dim Caderno = Classe_Financeiro_Contas_Manutencao_v2.Lancamento_Conta_Caderno(Me, Ordem_Cli_For, Ordem_Filial, Data, Descricao, Movimento)
         Dim Bancario = Classe_Financeiro_Contas_Manutencao_v2.Lancamento_Bancario(Me, Ordem_Cli_For, Ordem_Filial, Data, Descricao, Tela_Origem)
         For Each Conta In Contas_Credito
             Conta.Ordem_Formas_Recebimento_Pagamento_Origem = Registro
