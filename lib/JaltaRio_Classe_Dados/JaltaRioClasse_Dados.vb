@@ -239,7 +239,7 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
             End If
 
             Dim Guardadas = Linhas_Guardadas(_Contexto_Linha)
-            Dim Encontrada = Consulta.Where(Condicao).FirstOrDefault()
+            Dim Encontrada = Consulta.Where(DirectCast(New Valores_Por_Object().Visit(Condicao), Expression(Of Func(Of Entidade, Boolean)))).FirstOrDefault()
             ' A row the context already kept unchanged (written since by another screen) is read again, as stored.
             If Encontrada IsNot Nothing AndAlso Guardadas.Contains(Encontrada) Then DirectCast(Contexto_Linha, IObjectContextAdapter).ObjectContext.Refresh(RefreshMode.StoreWins, Encontrada)
             If Encontrada Is Nothing AndAlso Nova IsNot Nothing AndAlso Atende(Condicao, Nova) Then
@@ -293,6 +293,32 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
             Return False
         End Try
     End Function
+
+    ''' <summary>
+    ''' A condition's value that reads no row and goes through an Object (CLng(Valor) of a key handed on as Object, a
+    ''' field of the item a list holds as Object) is reckoned before the query, as Entity Framework takes no Object.
+    ''' </summary>
+    Private Class Valores_Por_Object
+        Inherits ExpressionVisitor
+        Public Overrides Function Visit(node As Expression) As Expression
+            If node Is Nothing Then Return Nothing
+            Dim Tipo = If(Nullable.GetUnderlyingType(node.Type), node.Type)
+            If Not (Tipo.IsPrimitive OrElse Tipo.IsEnum OrElse {GetType(String), GetType(Decimal), GetType(Date), GetType(Guid)}.Contains(Tipo)) Then Return MyBase.Visit(node)
+            Dim Partes As New Partes_Expressao
+            Partes.Visit(node)
+            If Partes.Lista.OfType(Of ParameterExpression)().Any() OrElse Not Partes.Lista.Any(Function(P) P.Type Is GetType(Object)) Then Return MyBase.Visit(node)
+            Return Expression.Constant(Expression.Lambda(node).Compile().DynamicInvoke(), node.Type)
+        End Function
+    End Class
+
+    Private Class Partes_Expressao
+        Inherits ExpressionVisitor
+        Public ReadOnly Lista As New List(Of Expression)
+        Public Overrides Function Visit(node As Expression) As Expression
+            If node IsNot Nothing Then Lista.Add(node)
+            Return MyBase.Visit(node)
+        End Function
+    End Class
 
     ''' <summary>The new row's context, kept aside by Acha1, becomes the row context again.</summary>
     Private Sub Voltar_Contexto_Nova(Contexto_Nova As Contexto)

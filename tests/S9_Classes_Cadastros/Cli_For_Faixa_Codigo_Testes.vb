@@ -59,4 +59,17 @@ Public Class Cli_For_Faixa_Codigo_Testes
                                              End Sub, Linhas)
     End Sub
 
+    ''' <summary>A customer opened from the search or the side list: the screen's Editar finds it by its key, handed on as an Object.</summary>
+    <Fact>
+    Public Sub Cliente_Aberto_Pela_Busca_E_Encontrado_Pela_Ordem_Dada_Como_Object()
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {{"Cli_For", {New S9_Classe_Dados.Cli_For With {.Ordem = 9001, .Codigo = "9001", .Nome = "Cliente Teste"}}}}
+        Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                 Dim Cliente As New Classe_Cli_For
+                                                 For Each Valor_Localizar As Object In {9001, 9001}
+                                                     Assert.True(Cliente.Acha1(Function(A) A.Ordem = CLng(Valor_Localizar)))
+                                                 Next
+                                                 Assert.Equal("Cliente Teste", Cliente.Linha.Nome)
+                                             End Sub, Linhas)
+    End Sub
+
 End Class

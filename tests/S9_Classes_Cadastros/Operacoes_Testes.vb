@@ -68,4 +68,17 @@ Public Class Operacoes_Testes
                                              End Sub, Linhas)
     End Sub
 
+    ''' <summary>A new operation's name, left: a free one is 0 to the screen's comparison, one in use gives the other's code.</summary>
+    <Fact>
+    Public Sub Nome_livre_compara_com_zero_e_nome_em_uso_da_o_codigo()
+        Dim Linhas As New Dictionary(Of String, IEnumerable)
+        Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                 Dim Controlador As New Classe_Operacoes
+                                                 Dim Nome_Repetido As String = Controlador.Busca_Nome_Repetido("VENDA TESTE")
+                                                 Assert.True(Nome_Repetido = 0)
+                                                 Linhas("Operacoes") = {New S9_Classe_Dados.Operacoes With {.Ordem = 3, .Codigo = "3", .Nome = "VENDA TESTE", .Entrada_Saida = "S"}}
+                                                 Assert.Equal("3", Controlador.Busca_Nome_Repetido("VENDA TESTE"))
+                                             End Sub, Linhas)
+    End Sub
+
 End Class

@@ -67,4 +67,27 @@ Public Class Correcao_Consignacao_Testes
         Assert.Equal(2D, Restante.Linha_Banco_Dados.Estoque_Efetivado)
     End Sub
 
+    ''' <summary>Concluir Marcados: a line's quantity typed before the operations are chosen recalculates it and goes on; Concluir refuses the missing operation.</summary>
+    <Fact>
+    Public Sub Quantidade_Digitada_Antes_Das_Operacoes_Recalcula_E_Concluir_Recusa_A_Operacao()
+        Dim Consignado = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Saida.Consignado))
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {{"View_Movimento_Prod_Serv JOIN", {New With {.Ordem = 7, .Sequencia = 10, .Data = #5/2/2026#, .Entrada_Saida = "S",
+            .Tipo_Da_Operacao = Consignado, .Tipo_Operacao = Consignado, .Ordem_Prod_Serv = 7, .Ordem_Cor = 0, .Ordem_Tamanho = 0, .Ordem_Edicao = 0, .Codigo = "7", .Nome = "Produto 7",
+            .Quantidade = 5D, .Preco_Unitario = 2D}}}}
+        Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                 Dim Correcao As New Classe_Correcao_Consignacoes With {.Opcao_Retirar_Concluir = True}
+                                                 Correcao.Detalhe_Cli_For.Desabilita_Buscas = True
+                                                 Correcao.Detalhe_Cli_For.Valor_Salvar = 1
+                                                 Correcao.Localizar(1, True).Wait()
+                                                 Correcao.Marcar_Corrigir()
+                                                 Dim Consignacao = Correcao.Detalhe.Single()
+                                                 Consignacao.Itens(0).Vendido = 1
+                                                 Consignacao.Calcular_Saldo_Consignacoes_Abertas()
+                                                 Correcao.Verificar_Obrigatoriedade_Operacoes()
+                                                 Assert.Equal(4D, Consignacao.Saldo)
+                                                 Dim Recusa = Assert.Throws(Of S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco)(Sub() Correcao.Concluir().GetAwaiter().GetResult())
+                                                 Assert.Equal("Operação Efetivação", Recusa.Nome_Campo)
+                                             End Sub, Linhas)
+    End Sub
+
 End Class

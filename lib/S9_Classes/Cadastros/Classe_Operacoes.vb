@@ -226,12 +226,12 @@ Public Class Classe_Operacoes
         Return If(Outra Is Nothing, "", Outra.Codigo & " - " & Outra.Nome)
     End Function
 
-    ''' <summary>The code of another operation of the direction with the same name ("" when none).</summary>
+    ''' <summary>The code of another operation of the direction with the same name ("0" when none, as the screen compares it with 0).</summary>
     Public Function Busca_Nome_Repetido(Nome As String) As String
         Dim Texto = If(Nome, "").Trim()
-        If Texto = "" Then Return ""
+        If Texto = "" Then Return "0"
         Dim Outra = Outra_Com(Function(O) O.Nome = Texto)
-        Return If(Outra Is Nothing, "", Outra.Codigo)
+        Return If(Outra Is Nothing, "0", Outra.Codigo)
     End Function
 
     Private Function Outra_Com(Condicao As Linq.Expressions.Expression(Of Func(Of Operacoes, Boolean))) As Operacoes

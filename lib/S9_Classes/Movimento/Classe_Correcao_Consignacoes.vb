@@ -179,16 +179,21 @@ Namespace Outros.Correcao_Erros.Correcao_Consignacoes
             Next
         End Sub
 
-        ''' <summary>Concluding the marked consignments that still hold a balance needs the effectivation and return operations.</summary>
-        Public Sub Verificar_Obrigatoriedade_Operacoes()
-            If Not Opcao_Retirar_Concluir OrElse Not _Consignacoes.Any(Function(C) C.Marcado AndAlso C.Saldo > 0) Then Exit Sub
+        ''' <summary>
+        ''' Concluding the marked consignments that still hold a balance needs the effectivation and return operations: the
+        ''' refusal of the first one missing (Nothing when none is), which Concluir throws; a quantity typed on a line, before
+        ''' the operations are chosen, only checks it.
+        ''' </summary>
+        Public Function Verificar_Obrigatoriedade_Operacoes() As Campo_Obrigatorio_Branco
+            If Not Opcao_Retirar_Concluir OrElse Not _Consignacoes.Any(Function(C) C.Marcado AndAlso C.Saldo > 0) Then Return Nothing
             If Classe_Consignacao_Configuracoes.Ordem(Opcoes.Detalhe_Operacao_Efetivacao) = 0 Then
-                Throw New Campo_Obrigatorio_Branco("Operação Efetivação", "O campo 'Operação Efetivação' deve ser preenchido.")
+                Return New Campo_Obrigatorio_Branco("Operação Efetivação", "O campo 'Operação Efetivação' deve ser preenchido.")
             End If
             If Classe_Consignacao_Configuracoes.Ordem(Opcoes.Detalhe_Operacao_Devolucao) = 0 Then
-                Throw New Campo_Obrigatorio_Branco("Operação Devolução", "O campo 'Operação Devolução' deve ser preenchido.")
+                Return New Campo_Obrigatorio_Branco("Operação Devolução", "O campo 'Operação Devolução' deve ser preenchido.")
             End If
-        End Sub
+            Return Nothing
+        End Function
 
         ''' <summary>
         ''' Checks that consignments are marked, that an option was chosen and that it has its operations, does what the
@@ -203,7 +208,8 @@ Namespace Outros.Correcao_Erros.Correcao_Consignacoes
             If Not (Opcao_Retirar OrElse Opcao_Retirar_Concluir OrElse Opcao_Retirar_Mantendo_Todas_Operacoes) Then
                 Throw New Campo_Obrigatorio_Branco("Opção", "Escolha o que fazer com as consignações marcadas.")
             End If
-            Verificar_Obrigatoriedade_Operacoes()
+            Dim Falta = Verificar_Obrigatoriedade_Operacoes()
+            If Falta IsNot Nothing Then Throw Falta
             Dim Marcadas = _Consignacoes.Where(Function(C) C.Marcado).ToList()
             If Opcao_Retirar OrElse Opcao_Retirar_Mantendo_Todas_Operacoes Then
                 For Each Consignacao In Marcadas
