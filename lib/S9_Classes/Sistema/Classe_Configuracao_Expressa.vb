@@ -145,14 +145,18 @@ Public Class Classe_Configuracao_Expressa
     ''' documents, step 3 the first employee (unless one with a password exists already).
     ''' </summary>
     Public Sub Efetivar_Configuracao_Expressa()
+        ' The passwords the screen copied serve this try alone: after a refusal, those typed next are copied and checked.
+        Dim Senha = Senha_Funcionario1, Senha_Novamente = Senha_Novamente_Funcionario1
+        Senha_Funcionario1 = Nothing
+        Senha_Novamente_Funcionario1 = Nothing
         Select Case Passo_Atual
             Case 2
                 Valida_Regime()
                 Gravar_Filial()
             Case 3
                 If Not Verifica_Funcionario_Fiscal_Existe() Then
-                    Valida_Funcionario(Nome_Funcionario1, Senha_Funcionario1, Senha_Novamente_Funcionario1)
-                    Gravar_Funcionario()
+                    Valida_Funcionario(Nome_Funcionario1, Senha, Senha_Novamente)
+                    Gravar_Funcionario(Senha)
                 End If
         End Select
         If Passo_Atual < 4 Then Passo_Atual += 1
@@ -207,7 +211,7 @@ Public Class Classe_Configuracao_Expressa
         Filial.Utilizo_Modulos_Fiscais = Habilitar_Emitir_Documentos_Fiscais
     End Sub
 
-    Private Sub Gravar_Funcionario()
+    Private Sub Gravar_Funcionario(Senha As String)
         Using Contexto = S9DbContext.Conectar(S9DbContext.Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
             Dim Codigos = Contexto.Set(Of Funcionarios)().Select(Function(F) F.Codigo).ToList()
             Dim Proximo = 1 + Codigos.Where(Function(C) IsNumeric(C)).Select(Function(C) CLng(C)).DefaultIfEmpty(0).Max()
@@ -215,7 +219,7 @@ Public Class Classe_Configuracao_Expressa
             Contexto.Set(Of Funcionarios)().Add(New Funcionarios With {.Codigo = Proximo.ToString(),
                                                                        .Nome = Nome,
                                                                        .Apelido = Nome,
-                                                                       .Senha = Extensoes_Criptografia_Shop8.Criptografa_Texto2(Senha_Funcionario1)})
+                                                                       .Senha = Extensoes_Criptografia_Shop8.Criptografa_Texto2(Senha)})
             Contexto.SaveChanges()
         End Using
     End Sub
