@@ -35,6 +35,40 @@ Public Class Meta_Vendas_Testes
         Assert.DoesNotContain(Gravacao.Comandos, Function(C) C.StartsWith("UPDATE"))
     End Sub
 
+    ''' <summary>Two goals on one screen, two employee goals added to each: each shows at once in its goal's list, and +10 % writes it raised.</summary>
+    <Fact>
+    Public Sub Metas_Dos_Funcionarios_Adicionadas_Aparecem_Na_Lista_Da_Meta_E_Sao_Reajustadas()
+        Dim Gravacao = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Metas As New Classe_Meta_Vendas
+                Dim Funcionarios = Metas.Controlador_Meta_Funcionario
+                For Each Mes In {3, 4}
+                    Metas.Nova_Linha()
+                    Assert.Empty(Funcionarios.Lista_Sync)
+                    Metas.Linha.Descricao = "Meta " & Mes
+                    Metas.Periodo_Inicio = New Date(2025, Mes, 1)
+                    Metas.Periodo_Fim = New Date(2025, Mes, 28)
+                    Metas.Gravar_Linha()
+                    For Each Vendedor In {(1, 5000D), (2, 3000D)}
+                        Funcionarios.Nova_Linha(Metas.Linha.Ordem)
+                        Funcionarios.Detalhe_Funcionario.Desabilita_Buscas = True
+                        Funcionarios.Detalhe_Funcionario.Valor_Salvar = Vendedor.Item1
+                        Funcionarios.Detalhe_Funcionario.Valor_Chave = "VEND" & Vendedor.Item1
+                        Funcionarios.Detalhe_Funcionario.Desabilita_Buscas = False
+                        Funcionarios.Linha.Meta = Vendedor.Item2
+                        Funcionarios.Gravar_Linha()
+                    Next
+                    Metas.Controlador_Editar.Tipo_Alteracao = Classe_Meta_Vendas_Editar.Aumentar
+                    Metas.Controlador_Editar.Valor_Alteracao = 10
+                    Metas.Reajustar_ValorMeta()
+                    Assert.Equal({"VEND1 5500", "VEND2 3300"}, Funcionarios.Lista_Sync.Cast(Of S9_Classe_Dados.View_Meta_Funcionarios)().Select(Function(M) M.Codigo & " " & M.Meta.ToString("0")))
+                Next
+            End Sub)
+        Assert.Equal(4, Gravacao.Comandos.Where(Function(C) C.StartsWith("INSERT [dbo].[View_Meta_Funcionarios]")).Count())
+        Assert.Equal(4, Gravacao.Comandos.Where(Function(C) C.StartsWith("UPDATE [dbo].[View_Meta_Funcionarios]")).Count())
+        Assert.Equal(5500D, Gravacao.Atualizada("View_Meta_Funcionarios").Values.OfType(Of Decimal)().Single())
+    End Sub
+
     <Fact>
     Public Sub Reajuste_das_metas_aumenta_ou_diminui_pelo_percentual_e_exige_tipo_e_percentual()
         Dim Editar As New Classe_Meta_Vendas_Editar With {.Tipo_Alteracao = Classe_Meta_Vendas_Editar.Aumentar, .Valor_Alteracao = 10}

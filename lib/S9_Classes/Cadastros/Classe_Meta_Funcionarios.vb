@@ -41,7 +41,8 @@ Public Class Classe_Meta_Funcionarios
     End Sub
 
     ''' <summary>
-    ''' Writes the employee goal. Throws Campo_Obrigatorio_Branco without an employee, Campo_Incorreto
+    ''' Writes the employee goal; a new one shows at once in the list (its copy there as stored, as Pesquisar reads it).
+    ''' Throws Campo_Obrigatorio_Branco without an employee, Campo_Incorreto
     ''' for a goal not above zero or an employee who already has a goal in this sales goal.
     ''' </summary>
     Public Overrides Sub Gravar_Linha()
@@ -60,7 +61,13 @@ Public Class Classe_Meta_Funcionarios
         Linha.Ordem_Funcionario = Ordem_Funcionario
         If Detalhe_Funcionario.Valor_Chave IsNot Nothing Then Linha.Codigo = CStr(Detalhe_Funcionario.Valor_Chave)
         If Detalhe_Funcionario.Valor_Detalhe IsNot Nothing Then Linha.Apelido = CStr(Detalhe_Funcionario.Valor_Detalhe)
+        Dim Nova = Linha_Nova
         MyBase.Gravar_Linha()
+        If Not Nova Then Exit Sub
+        Dim Gravada As New View_Meta_Funcionarios
+        JaltaRio_Funcoes.Objetos.Transfere_Dados(Linha, Gravada)
+        Contexto_Lista.Set(Of View_Meta_Funcionarios)().Attach(Gravada)
+        Lista.Add(Gravada)
     End Sub
 
     ''' <summary>
