@@ -47,4 +47,17 @@ Public Class Cheques_Relatorio_Testes
         Assert.Equal({6}, (New Classe_Cheques_Relatorio With {.Descontado_Baixado = True}).Filtrar_Situacoes(Cheques, Registros).Select(Function(C) C.Ordem))
     End Sub
 
+    ''' <summary>A cheque received in a sale's receipt keeps its kind in Tipo (Tipo_Conta left empty): the search picks the cheques by Tipo.</summary>
+    <Fact>
+    Public Sub Cheques_Sao_Lidos_Pelo_Tipo_Da_Conta()
+        Dim Busca = Consultas_Traduzidas_Testes.Comandos(
+            Sub()
+                Dim Relatorio As New Classe_Cheques_Relatorio With {.Data_Inicial = #12/11/2026#, .Data_Final = #12/22/2026#}
+                Relatorio.Detalhe_Filial.Desabilita_Buscas = True
+                Relatorio.Detalhe_Filial.Valor_Salvar = 3
+                Relatorio.Pesquisar_Cheques()
+            End Sub).First(Function(C) C.Contains("[dbo].[Financeiro_Contas]"))
+        Assert.Contains("[Tipo] IN (", Busca)
+    End Sub
+
 End Class

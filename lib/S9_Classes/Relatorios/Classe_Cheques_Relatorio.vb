@@ -107,7 +107,7 @@ Public Class Classe_Cheques_Relatorio
                 Dim Lidos = (From C In Filtrar_Situacoes(Contexto.Set(Of Financeiro_Contas)().AsNoTracking(), Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)())
                              Join P In Contexto.Set(Of Cli_For)() On C.Ordem_Cli_For Equals P.Ordem
                              Let Data = If(Por_Vencimento, C.Data_Vencimento, C.Data_Emissao)
-                             Where C.Pagar_Receber = Receber AndAlso Cheques.Contains(C.Tipo_Conta) AndAlso C.Ordem_Filial = Filial AndAlso
+                             Where C.Pagar_Receber = Receber AndAlso Cheques.Contains(C.Tipo) AndAlso C.Ordem_Filial = Filial AndAlso
                                    Data >= Inicio AndAlso Data < Fim AndAlso
                                    (Caixa = 0 OrElse C.Ordem_Caixa = Caixa) AndAlso (Vendedor = 0 OrElse C.Ordem_Vendedor1 = Vendedor) AndAlso
                                    (Cliente = 0 OrElse C.Ordem_Cli_For = Cliente)
