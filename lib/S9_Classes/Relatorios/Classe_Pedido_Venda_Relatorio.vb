@@ -93,8 +93,10 @@ Public Class Classe_Pedido_Venda_Relatorio
                                    Not I.Linha_Excluida AndAlso M.Data >= Inicio AndAlso M.Data < Fim AndAlso
                                    (Filial = 0 OrElse M.Ordem_Filial = Filial) AndAlso (Cliente = 0 OrElse M.Ordem_Cli_For = Cliente) AndAlso
                                    (Numero = 0 OrElse M.Sequencia = Numero)
-                             Select M.Sequencia, M.Data, Codigo_Cliente = C.Codigo, Nome_Cliente = C.Nome, V.Estoque_Efetivado, V.Desefetivado,
+                             Select M.Ordem, M.Sequencia, M.Data, Codigo_Cliente = C.Codigo, Nome_Cliente = C.Nome, V.Estoque_Efetivado, V.Desefetivado,
                                     I.Numero_Linha, I.Codigo, I.Nome, I.Quantidade, I.Saldo, I.Preco_Total_Com_Desconto).ToList()
+                ' An order nothing was delivered of keeps no balance in its items (the delivery writes it): all of it is to deliver.
+                Dim Com_Saldo = Lidos.Where(Function(L) L.Saldo > 0).Select(Function(L) L.Ordem).ToList()
                 Lista = (From L In Lidos
                          Let Estado = Situacao_Pedido(L.Estoque_Efetivado, L.Desefetivado)
                          Where Situacao = Situacoes.Todos OrElse Estado = Situacao
@@ -102,7 +104,7 @@ Public Class Classe_Pedido_Venda_Relatorio
                              .Pedido = L.Sequencia, .Data = L.Data,
                              .Cliente = If(L.Codigo_Cliente Is Nothing, "", L.Codigo_Cliente & " - " & L.Nome_Cliente),
                              .Situacao = Ex_Enumeradores.Ler_Nome(Estado), .Produto = L.Codigo & " - " & L.Nome,
-                             .Quantidade = L.Quantidade, .Saldo = If(Estado = Situacoes.Abertos, L.Saldo, 0D), .Valor = L.Preco_Total_Com_Desconto}).ToList()
+                             .Quantidade = L.Quantidade, .Saldo = If(Estado <> Situacoes.Abertos, 0D, If(Com_Saldo.Contains(L.Ordem), L.Saldo, L.Quantidade)), .Valor = L.Preco_Total_Com_Desconto}).ToList()
             End Using
             Select Case Ordem
                 Case Ordens.Pedido : Lista = Lista.OrderBy(Function(L) L.Pedido).ToList()
