@@ -41,4 +41,17 @@ Public Class Comissoes_Por_Venda_Relatorio_Testes
         Assert.Equal(4, Classe_Comissoes_Por_Venda_Relatorio.Comissionado_Dos_Itens({0, 4, 9}, 0))
     End Sub
 
+    ''' <summary>An open instalment keeps the receipt that made it in Ordem_Formas_Recebimento_Pagamento_Origem (the other is its settlement's): a sale is in instalments by it.</summary>
+    <Fact>
+    Public Sub Venda_A_Prazo_Pelas_Contas_Que_O_Recebimento_Gerou()
+        Dim Relatorio As New Classe_Comissoes_Por_Venda_Relatorio
+        Relatorio.Inicializacao()
+        Relatorio.Detalhe_Filial.Desabilita_Buscas = True
+        Relatorio.Detalhe_Filial.Valor_Salvar = 3
+        Dim Busca = Consultas_Traduzidas_Testes.Servidor(AddressOf Relatorio.Pesquisar, New Dictionary(Of String, IEnumerable) From {
+            {"Movimento JOIN", {New Movimento With {.Ordem = 4, .Sequencia = 4, .Data = Date.Today, .Ordem_Vendedor1 = 1}}}}).
+            Comandos.Single(Function(C) C.Contains("[dbo].[Financeiro_Contas]"))
+        Assert.Contains("[Ordem_Formas_Recebimento_Pagamento_Origem]", Busca)
+    End Sub
+
 End Class

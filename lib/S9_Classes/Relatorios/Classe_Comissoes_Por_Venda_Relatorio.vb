@@ -111,7 +111,7 @@ Public Class Classe_Comissoes_Por_Venda_Relatorio
     Friend Shared Function Calcular(Contexto As S9DbContext, Vendas As List(Of Movimento), Vendedor As Integer, Como As Integer) As List(Of Linha_Comissao_Venda)
         Dim Ordens = Vendas.Select(Function(M) M.Ordem).ToList()
         Dim Parceladas = (From R In Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)()
-                          Join C In Contexto.Set(Of Financeiro_Contas)() On C.Ordem_Formas_Recebimento_Pagamento Equals R.Ordem
+                          Join C In Contexto.Set(Of Financeiro_Contas)() On C.Ordem_Formas_Recebimento_Pagamento_Origem Equals R.Ordem
                           Join M In Contexto.Set(Of Movimento)() On R.Ordem_Movimento Equals M.Ordem
                           Where Ordens.Contains(R.Ordem_Movimento) AndAlso C.Data_Vencimento > M.Data
                           Select R.Ordem_Movimento).Distinct().ToList()
