@@ -22,4 +22,17 @@ Public Class Pedidos_Entrada_Relatorio_Testes
         Assert.Equal({15D, 12D, 35D}, {Pedido.Quantidade, Pedido.Saldo, Pedido.Total})
     End Sub
 
+    ''' <summary>A purchase order's save writes no balance in its items: an order not received has all of it still to receive.</summary>
+    <Fact>
+    Public Sub Pedido_Nao_Recebido_Tem_A_Receber_Toda_A_Quantidade()
+        Dim Relatorio As New Classe_Pedidos_Entrada_Relatorio
+        Relatorio.Detalhe_Data_Inicio.Valor_Salvar = #12/1/2026#
+        Relatorio.Detalhe_Data_Fim.Valor_Salvar = #12/22/2026#
+        Consultas_Traduzidas_Testes.Servidor(AddressOf Relatorio.Pesquisar_Pedidos, New Dictionary(Of String, IEnumerable) From {
+            {"Movimento JOIN", {New With {.Sequencia = 7, .Data = CType(#12/20/2026#, Date?), .Fornecedor_Nome = "F1", .Codigo = "P1", .Nome = "P1", .Codigo1 = "P1", .Nome1 = "P1",
+                                          .Quantidade = 30D, .Saldo = 0D, .Preco_Unitario = 2D, .Estoque_Efetivado = False, .Desefetivado = False,
+                                          .Cod_Fornec1 = "", .Cod_Fornec2 = "", .Cod_Fornec3 = "", .Cod_Fornec4 = "", .Cod_Fornec5 = "", .Cod_Fornec6 = ""}}}})
+        Assert.Equal({30D}, Relatorio.Lista.Select(Function(L) L.Saldo))
+    End Sub
+
 End Class

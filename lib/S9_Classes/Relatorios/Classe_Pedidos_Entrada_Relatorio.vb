@@ -126,7 +126,7 @@ Public Class Classe_Pedidos_Entrada_Relatorio
                                              .Pedido = L.Sequencia & If(L.Data.HasValue, " de " & L.Data.Value.ToString("dd/MM/yyyy"), ""),
                                              .Fornecedor = L.Fornecedor_Nome,
                                              .Codigo = Classe_Pedido_Fornecedor_Relatorio.Codigo_Impresso(L.Codigo, {L.Cod_Fornec1, L.Cod_Fornec2, L.Cod_Fornec3, L.Cod_Fornec4, L.Cod_Fornec5, L.Cod_Fornec6}, Numero),
-                                             .Produto = L.Nome, .Quantidade = L.Quantidade, .Saldo = L.Saldo, .Custo_Unitario = L.Preco_Unitario,
+                                             .Produto = L.Nome, .Quantidade = L.Quantidade, .Saldo = If(L.Estoque_Efetivado OrElse L.Desefetivado, 0D, L.Quantidade), .Custo_Unitario = L.Preco_Unitario,
                                              .Total = L.Quantidade * L.Preco_Unitario, .Recebido = L.Estoque_Efetivado, .Cancelado = L.Desefetivado})
                 Lista = Pedidos(Itens, Tipo, Modelo_Relatorio = 2)
             End Using

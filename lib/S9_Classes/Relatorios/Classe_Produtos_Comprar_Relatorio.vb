@@ -195,7 +195,7 @@ Public Class Classe_Produtos_Comprar_Relatorio
                                    Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
                                    Where X.M.Entrada_Saida = Entrada AndAlso Tipos_Pedido.Contains(O.Tipo) AndAlso Not V.Estoque_Efetivado AndAlso Not V.Desefetivado AndAlso
                                          X.M.Data >= Pedidos_De AndAlso X.M.Data < Pedidos_Fim
-                                   Group By X.I.Ordem_Prod_Serv Into Saldo = Sum(X.I.Saldo)).
+                                   Group By X.I.Ordem_Prod_Serv Into Saldo = Sum(X.I.Quantidade)).
                                   ToDictionary(Function(P) P.Ordem_Prod_Serv.Value, Function(P) P.Saldo)
                     End If
                     Dim Vendas = If(Not Com_Vendas, Nothing,
