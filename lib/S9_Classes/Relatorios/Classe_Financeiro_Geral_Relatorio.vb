@@ -36,7 +36,7 @@ Public Class Classe_Financeiro_Geral_Relatorio
     ''' <summary>The open accounts of one kind split into overdue, due today and due later on the day Hoje.</summary>
     Public Shared Function Resumo(Grupo As String, Contas As IEnumerable(Of Financeiro_Contas), Hoje As Date) As List(Of Linha_Financeiro_Geral)
         Dim Linha = Function(Descricao As String, Das As IEnumerable(Of Financeiro_Contas)) New Linha_Financeiro_Geral With {
-                        .Grupo = Grupo, .Descricao = Descricao, .Quantidade = Das.Count(), .Valor = Das.Sum(Function(C) C.Valor_Total)}
+                        .Grupo = Grupo, .Descricao = Descricao, .Quantidade = Das.Count(), .Valor = Das.Sum(Function(C) C.Valor_Total - C.Valor_Pago)}
         Return New List(Of Linha_Financeiro_Geral) From {
             Linha("Vencidas", Contas.Where(Function(C) C.Data_Vencimento.HasValue AndAlso C.Data_Vencimento.Value.Date < Hoje)),
             Linha("Vencendo hoje", Contas.Where(Function(C) C.Data_Vencimento.HasValue AndAlso C.Data_Vencimento.Value.Date = Hoje)),

@@ -27,8 +27,8 @@ Public Class Classe_Resumo_Contas_Pagar_Receber_Relatorio
         For Each Dia In Contas.Where(Function(C) C.Data_Vencimento.HasValue).GroupBy(Function(C) C.Data_Vencimento.Value.Date).OrderBy(Function(G) G.Key)
             Dim Linha As New Linha_Resumo_Contas_Pagar_Receber With {
                 .Data = Dia.Key,
-                .Receber = Dia.Where(Function(C) C.Pagar_Receber = Codigo_Receber).Sum(Function(C) C.Valor_Total),
-                .Pagar = Dia.Where(Function(C) C.Pagar_Receber <> Codigo_Receber).Sum(Function(C) C.Valor_Total)}
+                .Receber = Dia.Where(Function(C) C.Pagar_Receber = Codigo_Receber).Sum(Function(C) C.Valor_Total - C.Valor_Pago),
+                .Pagar = Dia.Where(Function(C) C.Pagar_Receber <> Codigo_Receber).Sum(Function(C) C.Valor_Total - C.Valor_Pago)}
             Linha.Saldo_Dia = Linha.Receber - Linha.Pagar
             Acumulado += Linha.Saldo_Dia
             Linha.Saldo_Acumulado = Acumulado
