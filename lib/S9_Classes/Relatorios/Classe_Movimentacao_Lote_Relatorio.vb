@@ -31,6 +31,14 @@ Public Class Classe_Movimentacao_Lote_Relatorio
     ''' <summary>The movements read by the last search, the oldest first.</summary>
     Public Property Lista As New List(Of Linha_Movimentacao_Lote)
 
+    ''' <summary>A lot typed is looked up among the lots of the product chosen (two products may hold lots of one name).</summary>
+    Public Sub New()
+        AddHandler Detalhe_Prod_Serv.Valor_SalvarChanged, Sub()
+                                                              Dim Produto = Chave_Filtro(Detalhe_Prod_Serv)
+                                                              Detalhe_Prod_Serv_Lote.Filtro = Function(L) L.Ordem_Prod_Serv.Value = Produto
+                                                          End Sub
+    End Sub
+
 
     ''' <summary>The movements in date order, each with the lot's balance after it (entries add, exits take away).</summary>
     Public Shared Function Com_Saldo(Movimentos As IEnumerable(Of Linha_Movimentacao_Lote)) As List(Of Linha_Movimentacao_Lote)
