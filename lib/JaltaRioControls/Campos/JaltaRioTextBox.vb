@@ -1348,7 +1348,7 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly ValorPadraoProperty As DependencyProperty = DependencyProperty.Register("ValorPadrao", GetType(Object), GetType(JaltaRioTextBox))
+    Public Shared ReadOnly ValorPadraoProperty As DependencyProperty = DependencyProperty.Register("ValorPadrao", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, AddressOf ValorPadrao_Mudou))
     Public Property ValorPadrao As Object
         Get
             Return CType(GetValue(ValorPadraoProperty), Object)
@@ -1357,6 +1357,16 @@ Public Class JaltaRioTextBox
             SetValue(ValorPadraoProperty, value)
         End Set
     End Property
+
+    ''' <summary>A field still empty once its bindings are read starts with its default value, handed on to its binding as if typed.</summary>
+    Private Shared Sub ValorPadrao_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim Campo As JaltaRioTextBox = CType(d, JaltaRioTextBox)
+        Campo.Dispatcher.BeginInvoke(Sub()
+                                         If Campo.ValorPadrao Is Nothing OrElse Not String.IsNullOrEmpty(Campo.Text) Then Return
+                                         Campo.Text = Campo.ValorPadrao.ToString()
+                                         Campo.GetBindingExpression(TextProperty)?.UpdateSource()
+                                     End Sub, DispatcherPriority.Loaded)
+    End Sub
 
     Public Shared ReadOnly LabelTextoProperty As DependencyProperty = DependencyProperty.Register("LabelTexto", GetType(String), GetType(JaltaRioTextBox))
     Public Property LabelTexto As String
@@ -1368,7 +1378,7 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly CaminhoBindingProperty As DependencyProperty = DependencyProperty.Register("CaminhoBinding", GetType(String), GetType(JaltaRioTextBox))
+    Public Shared ReadOnly CaminhoBindingProperty As DependencyProperty = DependencyProperty.Register("CaminhoBinding", GetType(String), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, AddressOf CaminhoBinding_Mudou))
     Public Property CaminhoBinding As String
         Get
             Return CType(GetValue(CaminhoBindingProperty), String)
@@ -1377,6 +1387,12 @@ Public Class JaltaRioTextBox
             SetValue(CaminhoBindingProperty, value)
         End Set
     End Property
+
+    ''' <summary>The field shows and edits the member of its data context that CaminhoBinding names, given back when it loses the focus.</summary>
+    Private Shared Sub CaminhoBinding_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        If String.IsNullOrEmpty(CStr(e.NewValue)) Then Return
+        CType(d, JaltaRioTextBox).SetBinding(TextProperty, New Binding(CStr(e.NewValue)) With {.Mode = BindingMode.TwoWay, .UpdateSourceTrigger = UpdateSourceTrigger.LostFocus})
+    End Sub
 
     Public Shared ReadOnly DefinirFocoProperty As DependencyProperty = DependencyProperty.Register("DefinirFoco", GetType(Boolean), GetType(JaltaRioTextBox))
     Public Property DefinirFoco As Boolean
