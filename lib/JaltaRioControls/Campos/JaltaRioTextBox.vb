@@ -37,9 +37,10 @@ Public Class JaltaRioTextBox
     ''' <summary>
     ''' A function key (F1 to F24, Alt too) acts on what was typed, as the click on the screen's button does: before any
     ''' screen's PreviewKeyDown or KeyDown sees it, the box with the keyboard focus hands on its own Text binding where it
-    ''' waits for the leave (LostFocus or the default; an Explicit one is the screen's to push), and a date or time box
-    ''' takes its value. Nothing else: the focus stays, and the box's leave (Sair_Do_Campo, the screens' LostFocus lookups
-    ''' and messages) runs when the focus really leaves it, as the screens' own handlers expect.
+    ''' waits for the leave (LostFocus or the default; an Explicit one is the screen's to push), a number box first shows
+    ''' its value as its leave does (Mostrar_Valor), and a date or time box takes its value. Nothing else: the focus stays,
+    ''' and the box's leave (Sair_Do_Campo, the screens' LostFocus lookups and messages) runs when the focus really leaves
+    ''' it, as the screens' own handlers expect.
     ''' </summary>
     Private Shared Sub Janela_PreviewKeyDown(sender As Object, e As KeyEventArgs)
         Dim Tecla = If(e.Key = Key.System, e.SystemKey, e.Key)
@@ -49,7 +50,10 @@ Public Class JaltaRioTextBox
         TryCast(Campo, JaltaRioTimePicker)?.Atualiza_Hora()
         Dim Ligacao = Campo.GetBindingExpression(TextProperty)
         If Ligacao IsNot Nothing AndAlso Ligacao.IsDirty AndAlso (Ligacao.ParentBinding.UpdateSourceTrigger = UpdateSourceTrigger.LostFocus OrElse
-                                                             Ligacao.ParentBinding.UpdateSourceTrigger = UpdateSourceTrigger.Default) Then Ligacao.UpdateSource()
+                                                             Ligacao.ParentBinding.UpdateSourceTrigger = UpdateSourceTrigger.Default) Then
+            TryCast(Campo, JaltaRioTextBoxNumerico)?.Mostrar_Valor()
+            Ligacao.UpdateSource()
+        End If
     End Sub
 
 #Region "Eventos"

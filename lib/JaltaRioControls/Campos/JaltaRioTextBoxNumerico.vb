@@ -108,7 +108,7 @@ Public Class JaltaRioTextBoxNumerico
         If Not Campo.IsKeyboardFocusWithin Then Campo.Mostrar_Valor()
     End Sub
 
-    Private Sub Mostrar_Valor()
+    Friend Sub Mostrar_Valor()
         _Atualizando = True
         Try
             ' SetCurrentValue mantém a ligação da tela com o texto: um valor local tomaria o lugar de uma ligação OneWay.
