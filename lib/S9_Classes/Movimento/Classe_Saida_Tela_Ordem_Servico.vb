@@ -154,6 +154,13 @@ Public Class Classe_Saida_Tela_Ordem_Servico
         End Set
     End Property
 
+    ''' <summary>The price tables the employee may give the order's parts (Tabelas_Preco_Disponiveis), by code and name as the parts' item header lists them.</summary>
+    Public ReadOnly Property Tabelas_Preco_Disponiveis_Produto As List(Of S9_Ambiente.Item_Lista)
+        Get
+            Return Tabelas_Preco_Disponiveis.Cast(Of View_Funcionarios_Tab_Bloqueadas_Tabelas_Preco)().Select(Function(T) New S9_Ambiente.Item_Lista(T.Ordem, T.Nome)).ToList()
+        End Get
+    End Property
+
     ''' <summary>The price table of the order's services (the settings' default until changed).</summary>
     Public Property Ordem_Tabela_Preco_Servico As Integer
         Get
