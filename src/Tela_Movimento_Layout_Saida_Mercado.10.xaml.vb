@@ -1252,7 +1252,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
                                                              Return Contexto.Set(Of Movimento_Ordem_Servico_Importada)().Any(Function(I) I.Ordem_Movimento_Ordem_Servico = Ordem_OS)
                                                          End Using
                                                      End Function)
-        If Ja_Importada Then
+        If Ja_Importada OrElse Controlador_Movimento_Tela_Saida.OS_Importada_Pendente(Ordem_OS) Then
             Exibir_Dialogo("Atenção", "Os itens dessa ordem de serviço já foram importados.", Retorna_Objeto_Foco_Aba_Atual(), False, Nothing)
             Exit Sub
         End If
