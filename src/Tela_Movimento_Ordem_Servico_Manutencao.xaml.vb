@@ -349,6 +349,8 @@ Public Class Tela_Movimento_Ordem_Servico_Manutencao : Inherits UserControl : Im
         End If
 
         If Volta_Primeira_Aba Then Slider_Menu.SelectedIndex = 0
+        ' Still on the items tab, the next part takes the order's parts price table (reading the order gave the services one).
+        If Aba_Itens_Utilizados.IsSelected Then Inicializa_Linha_Item(Controlador.Ordem_Tabela_Preco_Produto)
         ' The closed banner follows the order just loaded.
         Animar_Aba_Fechada(Controlador.Controlador_Movimento_Ordem_Servico.Linha.Fechada)
         ' Rebaselines after loading, so the loaded values do not count as edits.
