@@ -558,7 +558,7 @@ Partial Public Class Tela_Cli_For
         If Usar_Ordem Then
 
             'Localiza
-            Call Me._Controlador_Cli_For.Acha1(Function(A) A.Ordem = CLng(Valor_Localizar))
+            Call Me._Controlador_Cli_For.Acha1(Function(A) A.Ordem = CLng(Valor_Localizar), Nothing, True)
 
         Else
 
