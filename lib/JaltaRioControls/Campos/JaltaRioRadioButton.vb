@@ -134,7 +134,7 @@ Public Class JaltaRioRadioButton
         End Set
     End Property
 
-    Public Shared ReadOnly ValueColumnProperty As DependencyProperty = DependencyProperty.Register("ValueColumn", GetType(String), GetType(JaltaRioRadioButton))
+    Public Shared ReadOnly ValueColumnProperty As DependencyProperty = DependencyProperty.Register("ValueColumn", GetType(String), GetType(JaltaRioRadioButton), New PropertyMetadata(Nothing, AddressOf ValueColumn_Mudou))
     Public Property ValueColumn As String
         Get
             Return CType(GetValue(ValueColumnProperty), String)
@@ -143,6 +143,12 @@ Public Class JaltaRioRadioButton
             SetValue(ValueColumnProperty, value)
         End Set
     End Property
+
+    ''' <summary>O botão marcado é o membro de DataObject que ValueColumn nomeia, a não ser que o próprio botão ligue IsChecked.</summary>
+    Private Shared Sub ValueColumn_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        If String.IsNullOrEmpty(CStr(e.NewValue)) OrElse BindingOperations.IsDataBound(d, IsCheckedProperty) Then Return
+        BindingOperations.SetBinding(d, IsCheckedProperty, New Binding("DataObject." & CStr(e.NewValue)) With {.RelativeSource = RelativeSource.Self, .Mode = BindingMode.TwoWay})
+    End Sub
 
     Public Shared ReadOnly LabelTextProperty As DependencyProperty = DependencyProperty.Register("LabelText", GetType(Object), GetType(JaltaRioRadioButton))
     Public Property LabelText As Object

@@ -5025,7 +5025,7 @@ Public Class JaltaRioTextBox
         End Set
     End Property
 
-    Public Shared ReadOnly ValueColumnProperty As DependencyProperty = DependencyProperty.Register("ValueColumn", GetType(String), GetType(JaltaRioTextBox))
+    Public Shared ReadOnly ValueColumnProperty As DependencyProperty = DependencyProperty.Register("ValueColumn", GetType(String), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, AddressOf ValueColumn_Mudou))
     Public Property ValueColumn As String
         Get
             Return CType(GetValue(ValueColumnProperty), String)
@@ -5034,6 +5034,14 @@ Public Class JaltaRioTextBox
             SetValue(ValueColumnProperty, value)
         End Set
     End Property
+
+    ''' <summary>The field's value (a date picker's date, else its text, given back when it loses the focus) is the member of DataObject that ValueColumn names, unless the field binds it itself.</summary>
+    Private Shared Sub ValueColumn_Mudou(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        Dim Valor = If(TypeOf d Is JaltaRioDatePicker, JaltaRioDatePicker.Data_SelecionadaProperty, TextProperty)
+        If String.IsNullOrEmpty(CStr(e.NewValue)) OrElse BindingOperations.IsDataBound(d, Valor) Then Return
+        BindingOperations.SetBinding(d, Valor, New Binding("DataObject." & CStr(e.NewValue)) With {.RelativeSource = RelativeSource.Self, .Mode = BindingMode.TwoWay,
+                                     .UpdateSourceTrigger = If(Valor Is TextProperty, UpdateSourceTrigger.LostFocus, UpdateSourceTrigger.PropertyChanged)})
+    End Sub
 
     Public Shared ReadOnly ColumnNameProperty As DependencyProperty = DependencyProperty.Register("ColumnName", GetType(String), GetType(JaltaRioTextBox))
     Public Property ColumnName As String

@@ -94,6 +94,13 @@ Public Class Classe_Cli_For_Relatorio
     ''' <summary>The period chooses the customers who did not buy in it (Não) instead of those who did.</summary>
     Public Property Nao_Compraram As Boolean
 
+    ''' <summary>The advanced page: only the registers included in this period (by the register's log) and in the branch Detalhe_Filial_Cliente.</summary>
+    Public Property DataHoraCadastro_De As Date?
+    Public Property DataHoraCadastro_Ate As Date?
+    ''' <summary>Only those who bought or sold from this date on (the option set: those who did not; with no date, never).</summary>
+    Public Property CliQueCompraram_Inicial As Date?
+    Public Property Clientes_Que_Nao_Compraram_E_Ainda_Nao_Venderam As Boolean
+
     ''' <summary>The registers read by the last search.</summary>
     Public Property Lista As New List(Of Linha_Cli_For_Relatorio)
 
@@ -109,6 +116,9 @@ Public Class Classe_Cli_For_Relatorio
 
     ''' <summary>The purchase period is given whole or not at all, the final date not before the initial one.</summary>
     Public Sub Validar()
+        If DataHoraCadastro_De.HasValue AndAlso Not DataHoraCadastro_Ate.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Final", "O campo 'Data Final' deve ser preenchido.")
+        If DataHoraCadastro_Ate.HasValue AndAlso Not DataHoraCadastro_De.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Inicial", "O campo 'Data Inicial' deve ser preenchido.")
+        If DataHoraCadastro_De.HasValue AndAlso DataHoraCadastro_Ate.Value.Date < DataHoraCadastro_De.Value.Date Then Throw New Campo_Incorreto("Data Inicial", "A data inicial não pode ser posterior à data final.")
         If Data_Compraram_Inicial.HasValue AndAlso Not Data_Compraram_Final.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Final Compra Cliente", "O campo 'Data Final' deve ser preenchido.")
         If Data_Compraram_Final.HasValue AndAlso Not Data_Compraram_Inicial.HasValue Then Throw New Campo_Obrigatorio_Branco("Data Inicial Compra Cliente", "O campo 'Data Inicial' deve ser preenchido.")
         If Data_Compraram_Inicial.HasValue AndAlso Data_Compraram_Final.Value.Date < Data_Compraram_Inicial.Value.Date Then
@@ -148,6 +158,20 @@ Public Class Classe_Cli_For_Relatorio
                 If Bairro <> "" Then Consulta = Consulta.Where(Function(C) C.Bairro = Bairro)
                 If Cidade <> "" Then Consulta = Consulta.Where(Function(C) C.Cidade = Cidade)
                 If Estado <> "" Then Consulta = Consulta.Where(Function(C) C.Estado = Estado)
+                Dim Filial_Cadastro = Chave_Filtro(Detalhe_Filial_Cliente)
+                If Filial_Cadastro <> 0 Then Consulta = Consulta.Where(Function(C) C.Ordem_Filial = Filial_Cadastro)
+                If DataHoraCadastro_De.HasValue Then
+                    Dim Cadastrados = Incluidos(Contexto, DataHoraCadastro_De.Value.Date, DataHoraCadastro_Ate.Value.Date.AddDays(1))
+                    Consulta = Consulta.Where(Function(C) Cadastrados.Contains(C.Ordem))
+                End If
+                If CliQueCompraram_Inicial.HasValue OrElse Clientes_Que_Nao_Compraram_E_Ainda_Nao_Venderam Then
+                    Dim Movimentos = Sem_Orcamentos(Contexto.Set(Of Movimento)()).Where(Function(M) Not M.Apagado), Moveram = Not Clientes_Que_Nao_Compraram_E_Ainda_Nao_Venderam
+                    If CliQueCompraram_Inicial.HasValue Then
+                        Dim Desde = CliQueCompraram_Inicial.Value.Date
+                        Movimentos = Movimentos.Where(Function(M) M.Data >= Desde)
+                    End If
+                    Consulta = Consulta.Where(Function(C) Movimentos.Any(Function(M) M.Ordem_Cli_For = C.Ordem) = Moveram)
+                End If
                 If Prospeccao Then Consulta = Consulta.Where(Function(C) Not Saidas.Any(Function(M) M.Ordem_Cli_For = C.Ordem))
                 If Compra_Inicio.HasValue Then
                     Dim Inicio = Compra_Inicio.Value.Date, Fim = Compra_Fim.Value, Compraram = Not Nao_Compraram
@@ -196,6 +220,14 @@ Public Class Classe_Cli_For_Relatorio
         If Erro IsNot Nothing AndAlso Not Args.Handled Then Throw Erro
     End Sub
 
+    ''' <summary>The registers whose inclusion the register's log (module Clientes, action Inclusao, "[Registro N") dates from Inicio to before Fim.</summary>
+    Private Shared Function Incluidos(Contexto As S9DbContext, Inicio As Date, Fim As Date) As List(Of Integer)
+        Dim Modulo = Funcoes_Util_Dados.Modulo_Log.Clientes.ToString(), Acao = Funcoes_Util_Dados.Tipo_Log.Inclusao.ToString()
+        Return Contexto.Set(Of Log_Geral)().AsNoTracking().Where(Function(L) L.Modulo = Modulo AndAlso L.Acao = Acao AndAlso L.Data_Hora >= Inicio AndAlso L.Data_Hora < Fim).
+               Select(Function(L) L.Descricao).ToList().Select(Function(D) Text.RegularExpressions.Regex.Match(If(D, ""), "\[Registro (\d+)[ \]]")).
+               Where(Function(R) R.Success).Select(Function(R) CInt(R.Groups(1).Value)).Distinct().ToList()
+    End Function
+
     ''' <summary>Prints the registers read, with the columns the options asked for.</summary>
     Public Sub Abrir_Relatorios()
         Dim Titulo = Lista_Tipo_Relatorio.Where(Function(T) CType(T.Valor, Tipo_Relatorio_Tipo_Cliente_Fornecedor) = Tipo_Relatorio).Select(Function(T) T.Nome).FirstOrDefault()
@@ -215,6 +247,8 @@ Public Class Classe_Cli_For_Relatorio
         Modelo.Filtro("Grupo de Mala Direta", Detalhe_Grupo_Mala.Valor_Detalhe)
         Modelo.Filtro("Cidade", Valor_Cidade)
         Modelo.Filtro("Estado", Valor_Estado)
+        Modelo.Filtro("Filial", Detalhe_Filial_Cliente.Valor_Detalhe)
+        If DataHoraCadastro_De.HasValue Then Modelo.Filtro("Cadastrados de", DataHoraCadastro_De.Value.ToString("dd/MM/yyyy") & " a " & DataHoraCadastro_Ate.Value.ToString("dd/MM/yyyy"))
         If Data_Compraram_Inicial.HasValue Then Modelo.Filtro(If(Nao_Compraram, "Não compraram de", "Compraram de"), Data_Compraram_Inicial.Value.ToString("dd/MM/yyyy") & " a " & Data_Compraram_Final.Value.ToString("dd/MM/yyyy"))
         Relatorio.Aplica_Imagem(Modelo.Imagem, Modelo.Imagem.Location, Modelo.Imagem.Size)
         Relatorio.Abrir(Lista, Modelo)
