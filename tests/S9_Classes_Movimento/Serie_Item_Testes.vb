@@ -62,22 +62,26 @@ Public Class Serie_Item_Testes
     ''' <summary>
     ''' An exit takes a serial number only from the stock of its branch (View_Prod_Serv_Series, which counts effected movements):
     ''' S-1, registered available by a purchase not yet effected or held by another branch, is refused on the sale's serial
-    ''' panel; in the stock of branch 3, asked of the search, it is taken on the same panel.
+    ''' panel, and on the transfer's and service order's (built without Verificar_Configuracao); in the stock of branch 3,
+    ''' asked of the search, it is taken on the same panel.
     ''' </summary>
     <Fact>
     Public Sub Saida_Leva_Somente_Serie_Em_Estoque_Na_Filial()
-        Dim Linhas As New Dictionary(Of String, IEnumerable) From {{"Prod_Serv_Serie", {New Prod_Serv_Serie With {.Ordem = 11, .Ordem_Prod_Serv = 9, .Serie = "S-1", .Disponivel = True}}}}
-        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
-            Sub()
-                Dim Series = New Movimento_Item_Saida().Controlador_Movimento_Item_Serie
-                Series.Verificar_Configuracao = True
-                Series.Localiza("S-1", False)
-                Assert.Equal("Série", Assert.Throws(Of Campo_Incorreto)(Sub() Series.Gravar_Linha()).Nome_Campo)
-                Linhas.Add("View_Prod_Serv_Series", {New View_Prod_Serv_Series With {.Ordem = 11, .Ordem_Prod_Serv = 9, .Ordem_Filial = 3, .Serie = "S-1"}})
-                Assert.True(Series.Localiza("S-1", False))
-                Series.Gravar_Linha()
-                Assert.Equal(11, Assert.Single(Series.Lista).Ordem_Prod_Serv_Serie)
-            End Sub, Linhas)
+        Dim Servidor As Sem_Servidor = Nothing
+        For Each Verificar In {True, False}
+            Dim Linhas As New Dictionary(Of String, IEnumerable) From {{"Prod_Serv_Serie", {New Prod_Serv_Serie With {.Ordem = 11, .Ordem_Prod_Serv = 9, .Serie = "S-1", .Disponivel = True}}}}
+            Servidor = Consultas_Traduzidas_Testes.Servidor(
+                Sub()
+                    Dim Series = New Movimento_Item_Saida().Controlador_Movimento_Item_Serie
+                    Series.Verificar_Configuracao = Verificar
+                    Series.Localiza("S-1", False)
+                    Assert.Equal("Série", Assert.Throws(Of Campo_Incorreto)(Sub() Series.Gravar_Linha()).Nome_Campo)
+                    Linhas.Add("View_Prod_Serv_Series", {New View_Prod_Serv_Series With {.Ordem = 11, .Ordem_Prod_Serv = 9, .Ordem_Filial = 3, .Serie = "S-1"}})
+                    Assert.True(Series.Localiza("S-1", False))
+                    Series.Gravar_Linha()
+                    Assert.Equal(11, Assert.Single(Series.Lista).Ordem_Prod_Serv_Serie)
+                End Sub, Linhas)
+        Next
         Assert.Contains(3, Servidor.Valores(Servidor.Comandos.FindIndex(Function(C) C.Contains("[View_Prod_Serv_Series]"))).Values)
     End Sub
 

@@ -61,6 +61,9 @@ Public Class Classe_Movimento_Item_Serie
     ''' </summary>
     Public Property Verificar_Configuracao As Boolean
 
+    ''' <summary>The line Localiza found among the product's serial numbers on an exit, and did not take (refused by Gravar_Linha on every exit panel).</summary>
+    Private _Indisponivel As View_Movimento_Prod_Serv_Serie
+
     ''' <summary>
     ''' Makes the typed text the serial number being entered and looks it up among the product's serial
     ''' numbers: an entry brings in one the product does not have yet; an exit takes one the product has
@@ -72,11 +75,13 @@ Public Class Classe_Movimento_Item_Serie
         If _Linha Is Nothing Then Nova_Linha()
         _Linha.Serie = Serie
         _Linha.Ordem_Prod_Serv_Serie = 0
+        _Indisponivel = Nothing
         If Serie = "" Then Return False
         Dim Ordem_Prod_Serv As Integer? = _Item.Linha_Banco_Dados.Ordem_Prod_Serv
         Dim Existente As Prod_Serv_Serie
         Using Contexto As New S9DbContext(S9DbContext.Conexao)
             Existente = Contexto.Set(Of Prod_Serv_Serie)().FirstOrDefault(Function(S) S.Ordem_Prod_Serv = Ordem_Prod_Serv AndAlso S.Serie = Serie)
+            If Existente IsNot Nothing AndAlso Not Tela_Entrada Then _Indisponivel = _Linha
             Dim Ordem_Serie = If(Existente Is Nothing, 0, Existente.Ordem), Filial = CInt(S9_Ambiente.Ambiente.Filial_Atual.Instancia.Ordem)
             If Not Tela_Entrada AndAlso Ordem_Serie <> 0 AndAlso Not Contexto.Set(Of View_Prod_Serv_Series)().Where(Function(V) V.Ordem = Ordem_Serie AndAlso V.Ordem_Filial = Filial).Select(Function(V) V.Ordem).ToList().Any() Then Existente = Nothing
         End Using
@@ -96,7 +101,7 @@ Public Class Classe_Movimento_Item_Serie
         If _Linha Is Nothing OrElse String.IsNullOrWhiteSpace(_Linha.Serie) Then Throw New Campo_Obrigatorio_Branco("Serie")
         If _Lista.Contains(_Linha) Then Exit Sub
         If Localiza(_Linha.Serie) Then Throw New Campo_Incorreto("Série", "O item já possui a série " & _Linha.Serie & ".")
-        If Verificar_Configuracao AndAlso _Linha.Ordem_Prod_Serv_Serie = 0 Then Throw New Campo_Incorreto("Série", "A série " & _Linha.Serie & " não está disponível para este produto.")
+        If (Verificar_Configuracao OrElse _Linha Is _Indisponivel) AndAlso _Linha.Ordem_Prod_Serv_Serie = 0 Then Throw New Campo_Incorreto("Série", "A série " & _Linha.Serie & " não está disponível para este produto.")
         _Linha.Ordem_Movimento = _Item.Linha_Banco_Dados.Ordem_Movimento
         _Lista.Add(_Linha)
         Nova_Linha()
