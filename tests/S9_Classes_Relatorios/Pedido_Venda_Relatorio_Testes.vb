@@ -19,12 +19,15 @@ Public Class Pedido_Venda_Relatorio_Testes
         Assert.Equal({100D, 9D}, Pedidos.Select(Function(P) P.Valor))
     End Sub
 
-    ''' <summary>An order nothing was delivered of keeps no balance in its items (only a delivery writes it): all of it is still to deliver.</summary>
+    ''' <summary>
+    ''' An order nothing was delivered of keeps no balance in its items (only a delivery writes it): all of it is still to deliver.
+    ''' A confirmed order (its stock effected, as a delivery asks) is open until its last delivery.
+    ''' </summary>
     <Fact>
     Public Sub Pedido_Sem_Entrega_Tem_A_Entregar_Toda_A_Quantidade()
         Dim Item = Function(Pedido As Integer, Codigo As String, Quantidade As Decimal, Saldo As Decimal) New With {
                        .Ordem = Pedido, .Sequencia = Pedido, .Data = CType(#12/20/2026#, Date?), .Codigo = "C1", .Nome = "ANA",
-                       .Estoque_Efetivado = False, .Desefetivado = False, .Numero_Linha = 1, .Codigo1 = Codigo, .Nome1 = Codigo,
+                       .Estoque_Efetivado = True, .Desefetivado = False, .Numero_Linha = 1, .Codigo1 = Codigo, .Nome1 = Codigo,
                        .Quantidade = Quantidade, .Saldo = Saldo, .Preco_Total_Com_Desconto = 15D}
         Dim Relatorio As New Classe_Pedido_Venda_Relatorio With {.Data_Inicial = #12/1/2026#, .Data_Final = #12/22/2026#}
         Consultas_Traduzidas_Testes.Servidor(AddressOf Relatorio.Pesquisar_Pedido_Venda, New Dictionary(Of String, IEnumerable) From {

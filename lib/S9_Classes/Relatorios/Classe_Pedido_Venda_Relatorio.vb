@@ -7,7 +7,7 @@ Imports S9_Utilitarios_Dados
 ''' <summary>
 ''' Report of the sales orders (exits of an operation of the kind Pedido_Venda) of a period, of the branch and
 ''' customer chosen (all when none), of one order number (Pedido; 0: all) and situation: open (goods neither delivered
-''' nor the order undone), delivered (stock effected) or cancelled (undone). Layout: item by item under each order,
+''' nor the order undone), delivered (undone by its last delivery) or cancelled (undone). Layout: item by item under each order,
 ''' with what is still to deliver of each (Saldo), or one line per order. Pesquisar_Pedido_Venda reads them and raises
 ''' Pesquisa_Concluida; Abrir_Relatorios prints them.
 ''' </summary>
@@ -58,10 +58,10 @@ Public Class Classe_Pedido_Venda_Relatorio
     ''' <summary>The items of the orders read by the last search.</summary>
     Public Property Lista As New List(Of Linha_Pedido_Venda_Relatorio)
 
-    ''' <summary>The situation of an order from its stock flags: undone (cancelled), effected (delivered) or open.</summary>
-    Public Shared Function Situacao_Pedido(Estoque_Efetivado As Boolean, Desefetivado As Boolean) As Situacoes
+    ''' <summary>The situation of an order: undone (cancelled), delivered or open.</summary>
+    Public Shared Function Situacao_Pedido(Entregue As Boolean, Desefetivado As Boolean) As Situacoes
         If Desefetivado Then Return Situacoes.Cancelados
-        If Estoque_Efetivado Then Return Situacoes.Entregues
+        If Entregue Then Return Situacoes.Entregues
         Return Situacoes.Abertos
     End Function
 
@@ -97,8 +97,14 @@ Public Class Classe_Pedido_Venda_Relatorio
                                     I.Numero_Linha, I.Codigo, I.Nome, I.Quantidade, I.Saldo, I.Preco_Total_Com_Desconto).ToList()
                 ' An order nothing was delivered of keeps no balance in its items (the delivery writes it): all of it is to deliver.
                 Dim Com_Saldo = Lidos.Where(Function(L) L.Saldo > 0).Select(Function(L) L.Ordem).ToList()
+                ' A confirmed order counts in the stock until its last delivery, when it stops (as a cancelled one does): delivered
+                ' is an order that stopped with nothing left to deliver and sales made from it.
+                Dim Ordens_Lidas = Lidos.Select(Function(L) CType(L.Ordem, Integer?)).Distinct().ToList()
+                Dim Com_Entrega = Contexto.Set(Of Movimento)().Where(Function(E) Ordens_Lidas.Contains(E.Ordem_Movimento_Referenciado) AndAlso Not E.Apagado).
+                                  Select(Function(E) E.Ordem_Movimento_Referenciado.Value).Distinct().ToList()
                 Lista = (From L In Lidos
-                         Let Estado = Situacao_Pedido(L.Estoque_Efetivado, L.Desefetivado)
+                         Let Entregue = L.Desefetivado AndAlso Com_Entrega.Contains(L.Ordem) AndAlso Not Com_Saldo.Contains(L.Ordem)
+                         Let Estado = Situacao_Pedido(Entregue, L.Desefetivado AndAlso Not Entregue)
                          Where Situacao = Situacoes.Todos OrElse Estado = Situacao
                          Select New Linha_Pedido_Venda_Relatorio With {
                              .Pedido = L.Sequencia, .Data = L.Data,
