@@ -13,7 +13,7 @@ Public Class Movimentacao_Lote_Relatorio_Testes
         Assert.Equal({10D, 9D, 6D}, Linhas.Select(Function(L) L.Saldo))
     End Sub
 
-    ''' <summary>Two products may hold a lot of the same name: the lot typed is looked up among the chosen product's lots.</summary>
+    ''' <summary>Two products may hold a lot of the same name: the lot typed is looked up among the chosen product's lots, again when the product changes.</summary>
     <Fact>
     Public Sub Lote_Digitado_E_Procurado_Entre_Os_Do_Produto()
         Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
@@ -22,10 +22,12 @@ Public Class Movimentacao_Lote_Relatorio_Testes
                 Relatorio.Detalhe_Prod_Serv.Desabilita_Buscas = True
                 Relatorio.Detalhe_Prod_Serv.Valor_Salvar = 5
                 Relatorio.Detalhe_Prod_Serv_Lote.Valor_Chave = "L-01"
+                Relatorio.Detalhe_Prod_Serv.Valor_Salvar = 6
             End Sub)
         Dim Busca = Servidor.Comandos.FindIndex(Function(C) C.Contains("FROM [dbo].[Prod_Serv_Lote]"))
         Assert.Matches("WHERE .*\[Ordem_Prod_Serv\] = @", Servidor.Comandos(Busca).Replace(vbCrLf, " "))
         Assert.Contains(CObj(5), Servidor.Valores(Busca).Values)
+        Assert.Contains(CObj(6), Servidor.Valores(Servidor.Comandos.FindLastIndex(Function(C) C.Contains("FROM [dbo].[Prod_Serv_Lote]"))).Values)
     End Sub
 
 End Class

@@ -31,11 +31,14 @@ Public Class Classe_Movimentacao_Lote_Relatorio
     ''' <summary>The movements read by the last search, the oldest first.</summary>
     Public Property Lista As New List(Of Linha_Movimentacao_Lote)
 
-    ''' <summary>A lot typed is looked up among the lots of the product chosen (two products may hold lots of one name).</summary>
+    ''' <summary>A lot typed is looked up among the lots of the product chosen (two products may hold lots of one name), again when the product changes.</summary>
     Public Sub New()
         AddHandler Detalhe_Prod_Serv.Valor_SalvarChanged, Sub()
                                                               Dim Produto = Chave_Filtro(Detalhe_Prod_Serv)
                                                               Detalhe_Prod_Serv_Lote.Filtro = Function(L) L.Ordem_Prod_Serv.Value = Produto
+                                                              Dim Lote = Detalhe_Prod_Serv_Lote.Valor_Chave
+                                                              Detalhe_Prod_Serv_Lote.Valor_Chave = Nothing
+                                                              Detalhe_Prod_Serv_Lote.Valor_Chave = Lote
                                                           End Sub
     End Sub
 
