@@ -105,6 +105,7 @@ Public Class Classe_Movimento_Pedido_Compra_Recebimento_Parcial
             Dim Operacao_Pedido = If(_Pedido.Controlador_Operacoes.Linha Is Nothing, 0, _Pedido.Controlador_Operacoes.Linha.Ordem)
             Novo_Pedido = Copiar(Operacao_Pedido, Restantes.ToDictionary(Function(I) I.Item, Function(I) I.Quantidade_Restante))
         End If
+        _Pedido.Linha.Desefetivado_Estoque = True
         _Pedido.Efetiva_Estoque(True, False).Wait()
         Return Tuple.Create(Novo_Pedido, Nova_Entrada)
     End Function
