@@ -307,7 +307,9 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
             Dim Partes As New Partes_Expressao
             Partes.Visit(node)
             If Partes.Lista.OfType(Of ParameterExpression)().Any() OrElse Not Partes.Lista.Any(Function(P) P.Type Is GetType(Object)) Then Return MyBase.Visit(node)
-            Return Expression.Constant(Expression.Lambda(node).Compile().DynamicInvoke(), node.Type)
+            ' Held in a field, as a captured variable is, so that Entity Framework sends it as a parameter.
+            Dim Valor = Activator.CreateInstance(GetType(Runtime.CompilerServices.StrongBox(Of )).MakeGenericType(node.Type), Expression.Lambda(node).Compile().DynamicInvoke())
+            Return Expression.Field(Expression.Constant(Valor), "Value")
         End Function
     End Class
 

@@ -63,13 +63,17 @@ Public Class Cli_For_Faixa_Codigo_Testes
     <Fact>
     Public Sub Cliente_Aberto_Pela_Busca_E_Encontrado_Pela_Ordem_Dada_Como_Object()
         Dim Linhas As New Dictionary(Of String, IEnumerable) From {{"Cli_For", {New S9_Classe_Dados.Cli_For With {.Ordem = 9001, .Codigo = "9001", .Nome = "Cliente Teste"}}}}
-        Consultas_Traduzidas_Testes.Servidor(Sub()
-                                                 Dim Cliente As New Classe_Cli_For
-                                                 For Each Valor_Localizar As Object In {9001, 9001}
-                                                     Assert.True(Cliente.Acha1(Function(A) A.Ordem = CLng(Valor_Localizar)))
-                                                 Next
-                                                 Assert.Equal("Cliente Teste", Cliente.Linha.Nome)
-                                             End Sub, Linhas)
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                                Dim Cliente As New Classe_Cli_For
+                                                                For Each Valor_Localizar As Object In {9001, 9001}
+                                                                    Assert.True(Cliente.Acha1(Function(A) A.Ordem = CLng(Valor_Localizar)))
+                                                                Next
+                                                                Assert.Equal("Cliente Teste", Cliente.Linha.Nome)
+                                                            End Sub, Linhas)
+        ' The key is sent to the search as a parameter, not written into its SQL.
+        Dim Buscas = Servidor.Comandos.Where(Function(C) C.Contains("TOP (1)")).ToList()
+        Assert.NotEmpty(Buscas)
+        Assert.All(Buscas, Sub(C) Assert.DoesNotContain("9001", C))
     End Sub
 
 End Class
