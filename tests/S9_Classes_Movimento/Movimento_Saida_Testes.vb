@@ -123,13 +123,16 @@ Public Class Movimento_Saida_Testes
     End Sub
 
     ''' <summary>
-    ''' Order 903 imported into a sale not written yet is taken as imported (the screen refuses it again); a new sale
-    ''' started instead has imported none.
+    ''' Order 903 imported into a sale not written yet is taken as imported (the screen refuses it again), and item 20 of sale 7
+    ''' given back pays 150,00 of it; a new sale started instead, or sale 1 opened from the search (Lida), has imported and been
+    ''' given none, and its F2 writes neither.
     ''' </summary>
-    <Fact>
-    Public Sub Ordem_De_Servico_Importada_Na_Venda_Nao_Gravada_Conta_Como_Importada()
-        Dim Importadas As New List(Of Boolean)
-        Consultas_Traduzidas_Testes.Servidor(
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub Ordem_De_Servico_Importada_Na_Venda_Nao_Gravada_Conta_Como_Importada(Lida As Boolean)
+        Dim Importadas As New List(Of Boolean), Trocados As New List(Of Decimal)
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
             Sub()
                 Dim Venda As New Classe_Movimento_Saida_Tela_Saida
                 Venda.Nova_Linha()
@@ -139,11 +142,22 @@ Public Class Movimento_Saida_Testes
                 Importadas.Add(Venda.OS_Importada_Pendente(903))
                 Venda.Importar_Itens_Ordem_Servico(OS)
                 Importadas.Add(Venda.OS_Importada_Pendente(903))
-                Venda.Nova_Linha()
+                Dim Vendido As New Movimento_Item_Saida With {.Quantidade = 1D, .Preco_Unitario = 150D}
+                Vendido.Linha_Banco_Dados.Ordem = 20
+                Vendido.Linha_Banco_Dados.Ordem_Movimento = 7
+                Venda.Adicionar_Prod_Serv_Troca_Simplificada({Vendido})
+                Venda.Confirmar_Troca()
+                Trocados.Add(Venda.Controlador_Formas_Recebimento_Pagamento.Valor_Produtos_Trocados)
+                If Lida Then Assert.True(Venda.Editar_Ordem(1, True, False, Nothing, True, Usar_Ordem:=True).Result) Else Venda.Nova_Linha()
                 Importadas.Add(Venda.OS_Importada_Pendente(903))
-            End Sub)
+                Trocados.Add(Venda.Controlador_Formas_Recebimento_Pagamento.Valor_Produtos_Trocados)
+                Venda.Gravar()
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Movimento", {New Movimento With {.Ordem = 1, .Sequencia = 101, .Entrada_Saida = "S"}}}})
 
         Assert.Equal({False, True, False}, Importadas)
+        Assert.Equal({150D, 0D}, Trocados)
+        Assert.DoesNotContain(Servidor.Comandos, Function(C) C.StartsWith("INSERT [dbo].[Movimento_Ordem_Servico_Importada]("))
+        Assert.DoesNotContain(Servidor.Comandos.Select(Function(C, I) If(C.StartsWith("INSERT [dbo].[Movimento]("), Servidor.Valores(I), Nothing)), Function(V) V IsNot Nothing AndAlso CStr(V("Entrada_Saida")) = "E")
     End Sub
 
     ''' <summary>

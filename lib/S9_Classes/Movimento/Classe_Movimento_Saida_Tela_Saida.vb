@@ -169,6 +169,18 @@ Public Class Classe_Movimento_Saida_Tela_Saida
     ''' <summary>A new sale starts with no exchange nor service order imported: the returns and orders of the sale before stay with it.</summary>
     Public Overrides Sub Nova_Linha()
         MyBase.Nova_Linha()
+        Limpar_Troca_OS()
+    End Sub
+
+    ''' <summary>Another sale read (the search, the side list, its number) starts, as a new one, with none of the sale before; the same sale read again keeps them.</summary>
+    Public Overrides Function Acha1(Ordem As Long, Optional Incluir As String() = Nothing, Optional Novo_Contexto As Boolean = False) As Boolean
+        Dim Ordem_Lida = If(Linha Is Nothing, 0, Linha.Ordem)
+        If Not MyBase.Acha1(Ordem, Incluir, Novo_Contexto) Then Return False
+        If Linha.Ordem <> Ordem_Lida Then Limpar_Troca_OS()
+        Return True
+    End Function
+
+    Private Sub Limpar_Troca_OS()
         _Controladores_Entrada.Clear()
         _Itens_Devolvidos.Clear()
         _OS_Importadas_Pendentes.Clear()
