@@ -35,13 +35,16 @@ Public Class Meta_Vendas_Testes
         Assert.DoesNotContain(Gravacao.Comandos, Function(C) C.StartsWith("UPDATE"))
     End Sub
 
-    ''' <summary>Two goals on one screen, two employee goals added to each: each shows at once in its goal's list, and +10 % writes it raised.</summary>
+    ''' <summary>Two goals on one screen, two employee goals added to each: each shows at once in its goal's list, and +10 % chosen in the "Editar todas" panel writes it raised.</summary>
     <Fact>
     Public Sub Metas_Dos_Funcionarios_Adicionadas_Aparecem_Na_Lista_Da_Meta_E_Sao_Reajustadas()
         Dim Gravacao = Consultas_Traduzidas_Testes.Servidor(
             Sub()
                 Dim Metas As New Classe_Meta_Vendas
                 Dim Funcionarios = Metas.Controlador_Meta_Funcionario
+                ' "Editar todas": the panel's change and percentage boxes, bound on the goal screen that holds the controller.
+                Dim Tela = New With {.Controlador = Metas}
+                Dim Painel = Function(Caixa As String, Atributo As String) Campos_Ligados_Testes.Caminho("UC_Meta_Vendas_Editar_Metas", Caixa, Atributo)
                 For Each Mes In {3, 4}
                     Metas.Nova_Linha()
                     Assert.Empty(Funcionarios.Lista_Sync)
@@ -58,8 +61,9 @@ Public Class Meta_Vendas_Testes
                         Funcionarios.Linha.Meta = Vendedor.Item2
                         Funcionarios.Gravar_Linha()
                     Next
-                    Metas.Controlador_Editar.Tipo_Alteracao = Classe_Meta_Vendas_Editar.Aumentar
-                    Metas.Controlador_Editar.Valor_Alteracao = 10
+                    Assert.Equal({"Aumentar", "Diminuir"}, CType(Campos_Ligados_Testes.Ler(Tela, Painel("Meta_Editar_Metas", "ItemsSource")), String()))
+                    Campos_Ligados_Testes.Escrever(Tela, Painel("Meta_Editar_Metas", "SelectedValue"), "Aumentar")
+                    Campos_Ligados_Testes.Escrever(Tela, Painel("Perc_Meta", "Valor"), 10)
                     Metas.Reajustar_ValorMeta()
                     Assert.Equal({"VEND1 5500", "VEND2 3300"}, Funcionarios.Lista_Sync.Cast(Of S9_Classe_Dados.View_Meta_Funcionarios)().Select(Function(M) M.Codigo & " " & M.Meta.ToString("0")))
                 Next
