@@ -81,7 +81,7 @@ Public Class Classe_Cobranca_Relatorio
         Try
             Using Contexto = S9DbContext.Conectar(Conexao, Ambiente.Banco_Dados.Caminho_ArqID)
                 For Each Nome In Contexto.Set(Of Grupos_Passos_Cobranca_Itens)().AsNoTracking().
-                                 Select(Function(P) P.Titulo).Distinct().ToList().Where(Function(N) Not String.IsNullOrEmpty(N)).OrderBy(Function(N) N)
+                                 ToList().Select(Function(P) If(String.IsNullOrEmpty(P.Descricao), P.Sequencia.ToString(), P.Descricao)).Distinct().OrderBy(Function(N) N)
                     Passos_Cobranca.Add(New Passo_Cobranca With {.Nome = Nome})
                 Next
             End Using
