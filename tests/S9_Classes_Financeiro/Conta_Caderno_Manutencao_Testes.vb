@@ -2,6 +2,7 @@ Imports S9_Ambiente.Enumerador.Financeiro
 Imports S9_Classe_Dados
 Imports S9_Classes
 Imports S9_Excecao.Excecoes.Validacao
+Imports System.Text.RegularExpressions
 Imports Xunit
 
 Public Class Conta_Caderno_Manutencao_Testes
@@ -52,6 +53,34 @@ Public Class Conta_Caderno_Manutencao_Testes
         Classe_Financeiro_Conta_Caderno_Manutencao_v2.Baixar_Lancamentos({Retirado}, Tipo_Baixa_Conta_Caderno.Sangria_Valor_Cliente_Nao_Recebeu, 0D, 8D, Recebidos, Data)
         Assert.Equal({10D, 2D}, {Retirado.Valor_Base, Retirado.Qtde_Base})
         Assert.Equal(Efetivada, Retirado.Situacao)
+    End Sub
+
+    <Fact>
+    Public Sub Recebimento_Menor_Fica_Em_Aberto_No_Lancamento_Sem_Nova_Conta_Duas_Vezes()
+        ' Caderno 1 of 100,00 received by 60,00, then by 30,00 on the same screen: the settlement has partial receipts off
+        ' (the payment screen announces no new account), confirms the smaller value and leaves the rest on the entry.
+        Dim Controlador As Classe_Financeiro_Conta_Caderno_Manutencao_v2 = Nothing
+        Consultas_Traduzidas_Testes.Servidor(Sub() Controlador = New Classe_Financeiro_Conta_Caderno_Manutencao_v2(Pagar_Receber.Receber, Tela_De_Origem.Manutencao_Contas))
+        Dim Pago = 0D
+        For Each Valor In {60D, 30D}
+            Dim Caderno1 As New View_Financeiro_Contas_Busca_Conta_Caderno With {.Ordem = 5, .Ordem_Cli_For = 1, .Ordem_Filial = 3, .Descricao = "Caderno 1", .Valor_Base = 100D, .Valor_Pago = Pago}
+            Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+                Sub()
+                    Controlador.Lista_Selecionados = New List(Of View_Financeiro_Contas_Busca_Conta_Caderno) From {Caderno1}
+                    Controlador.Transfere_Configuracoes_Formas_Recebimento_Pagamento()
+                    Controlador.Preenche_Informacoes_Valor()
+                    Dim Formas = Controlador.Formas_Recebimento_Pagamento
+                    Assert.False(Formas.Configuracoes.Permite_Recebimento_Parcial)
+                    Formas.Linha.Dinheiro_Valor = Valor
+                    Formas.Detalhe_Caixa.Valor_Salvar = 1
+                    Formas.Confirmar_Recebimento(True)
+                    Assert.True(Controlador.Gravar_Baixa().Result)
+                End Sub, New Dictionary(Of String, IEnumerable) From {{"View_Financeiro_Contas_Busca_Conta_Caderno", {Caderno1}}})
+            Dim Atualizacao = Servidor.Comandos.Single(Function(C) C.StartsWith("UPDATE [dbo].[View_Financeiro_Contas_Busca_Conta_Caderno]"))
+            Pago = CDec(Servidor.Atualizada("View_Financeiro_Contas_Busca_Conta_Caderno")(Regex.Match(Atualizacao, "\[Valor_Pago\] = (@\d+)").Groups(1).Value))
+            Assert.DoesNotContain(Servidor.Comandos, Function(C) C.StartsWith("INSERT [dbo].[Financeiro_Contas]("))
+        Next
+        Assert.Equal(90D, Pago)
     End Sub
 
 End Class

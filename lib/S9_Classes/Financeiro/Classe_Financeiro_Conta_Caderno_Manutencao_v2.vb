@@ -205,11 +205,16 @@ Public Class Classe_Financeiro_Conta_Caderno_Manutencao_v2
         End Select
     End Sub
 
-    ''' <summary>A new settlement of the customer and branch of the first entry chosen, posted to the level 3 account chosen.</summary>
+    ''' <summary>
+    ''' A new settlement of the customer and branch of the first entry chosen, posted to the level 3 account chosen; what a
+    ''' smaller receipt leaves stays open on the entries, so it makes no new account (partial receipts off) and asks nothing.
+    ''' </summary>
     Public Sub Transfere_Configuracoes_Formas_Recebimento_Pagamento()
         Dim Primeira = Lista_Selecionados.First()
         Formas_Recebimento_Pagamento = New Classe_Formas_Recebimento_Pagamento_v2(Tipo_RecPag, Tela_Origem, Primeira.Ordem_Cli_For, Primeira.Ordem_Filial)
         Formas_Recebimento_Pagamento.Detalhe_Plano_Contas3.Valor_Salvar = Detalhe_Plano_Contas3.Valor_Salvar
+        Formas_Recebimento_Pagamento.Configuracoes.Permite_Recebimento_Parcial = False
+        Formas_Recebimento_Pagamento.Resto_Fica_Nas_Contas = True
     End Sub
 
     ''' <summary>

@@ -69,6 +69,8 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     ''' <summary>The due date and description of that new account (the partial panel's Vencimento and description).</summary>
     Public Property Vencimento_Parcial As Date?
     Public Property Descricao_Parcial As String
+    ''' <summary>What a smaller receipt leaves stays open on the accounts settled (a tab account's entries): taken with partial receipts off.</summary>
+    Public Property Resto_Fica_Nas_Contas As Boolean
 
     ''' <summary>
     ''' What the accounts made by the settlement are described and credited with: the note or coupon number of the
@@ -617,7 +619,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     ''' person the accounts it makes take). With Validar: a register is needed for cash, the
     ''' limits of interest, fine and discount hold, something is paid when something is to be paid (nothing when the
     ''' accounts come to nothing, as a tab account's discount), less than the total only where partial receipts are allowed
-    ''' (payments always), more than the total only as change from cash or where the screen allows it.
+    ''' (payments always, and where the rest stays open on the accounts), more than the total only as change from cash or where the screen allows it.
     ''' </summary>
     Public Sub Confirmar_Recebimento(Optional Validar As Boolean = True)
         If Validar Then
@@ -629,7 +631,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
             Valida_Multa_Acima_Limite()
             Valida_Desconto_Acima_Limite()
             If Valor_Pago_Recebido_Calculado <= 0 AndAlso Total_Geral > 0 Then Throw New Campo_Obrigatorio_Branco("Valor", "Informe o valor " & If(Tipo_Recebimento_Pagamento = Pagar_Receber.Pagar, "pago.", "recebido."))
-            If Valor_Faltante > 0 AndAlso Tipo_Recebimento_Pagamento <> Pagar_Receber.Pagar AndAlso Not Configuracoes.Permite_Recebimento_Parcial Then
+            If Valor_Faltante > 0 AndAlso Tipo_Recebimento_Pagamento <> Pagar_Receber.Pagar AndAlso Not Configuracoes.Permite_Recebimento_Parcial AndAlso Not Resto_Fica_Nas_Contas Then
                 Throw New Campo_Incorreto("Valor", "O valor informado é menor que o valor da conta e esta tela não permite recebimento parcial.")
             End If
             Dim Permite_Maior = If(Tipo_Recebimento_Pagamento = Pagar_Receber.Pagar, Configuracoes.Permite_Pagamento_Maior_Que_Total, Configuracoes.Permite_Recebimento_Maior_Que_Total)
