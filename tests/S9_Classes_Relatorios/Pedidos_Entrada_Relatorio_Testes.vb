@@ -22,17 +22,25 @@ Public Class Pedidos_Entrada_Relatorio_Testes
         Assert.Equal({15D, 12D, 35D}, {Pedido.Quantidade, Pedido.Saldo, Pedido.Total})
     End Sub
 
-    ''' <summary>A purchase order's save writes no balance in its items: an order not received has all of it still to receive.</summary>
+    ''' <summary>
+    ''' A purchase order's save writes no balance in its items: an order not received, typed or confirmed (its stock effected),
+    ''' has all of it still to receive; an order undone by the entry its goods came in by is received. Both kinds on one report.
+    ''' </summary>
     <Fact>
     Public Sub Pedido_Nao_Recebido_Tem_A_Receber_Toda_A_Quantidade()
         Dim Relatorio As New Classe_Pedidos_Entrada_Relatorio
         Relatorio.Detalhe_Data_Inicio.Valor_Salvar = #12/1/2026#
         Relatorio.Detalhe_Data_Fim.Valor_Salvar = #12/22/2026#
-        Consultas_Traduzidas_Testes.Servidor(AddressOf Relatorio.Pesquisar_Pedidos, New Dictionary(Of String, IEnumerable) From {
-            {"Movimento JOIN", {New With {.Sequencia = 7, .Data = CType(#12/20/2026#, Date?), .Fornecedor_Nome = "F1", .Codigo = "P1", .Nome = "P1", .Codigo1 = "P1", .Nome1 = "P1",
-                                          .Quantidade = 30D, .Saldo = 0D, .Preco_Unitario = 2D, .Estoque_Efetivado = False, .Desefetivado = False,
-                                          .Cod_Fornec1 = "", .Cod_Fornec2 = "", .Cod_Fornec3 = "", .Cod_Fornec4 = "", .Cod_Fornec5 = "", .Cod_Fornec6 = ""}}}})
-        Assert.Equal({30D}, Relatorio.Lista.Select(Function(L) L.Saldo))
+        Dim Pedido = Function(Sequencia As Integer, Efetivado As Boolean, Desefetivado As Boolean) New With {
+            .Sequencia = Sequencia, .Data = CType(#12/20/2026#, Date?), .Fornecedor_Nome = "F1", .Codigo = "P1", .Nome = "P1", .Codigo1 = "P1", .Nome1 = "P1",
+            .Quantidade = 30D, .Saldo = 0D, .Preco_Unitario = 2D, .Estoque_Efetivado = Efetivado, .Desefetivado = Desefetivado,
+            .Cod_Fornec1 = "", .Cod_Fornec2 = "", .Cod_Fornec3 = "", .Cod_Fornec4 = "", .Cod_Fornec5 = "", .Cod_Fornec6 = ""}
+        Dim Linhas As New Dictionary(Of String, IEnumerable) From {{"Movimento JOIN", {Pedido(7, False, False), Pedido(9, True, False), Pedido(10, False, True)}}}
+        Consultas_Traduzidas_Testes.Servidor(AddressOf Relatorio.Pesquisar_Pedidos, Linhas)
+        Assert.Equal({"7: 30", "9: 30"}, Relatorio.Lista.Select(Function(L) L.Sequencia & ": " & L.Saldo))
+        Relatorio.Detalhe_Tipo.Valor_Salvar = CInt(Tipo_Pedidos_Entrada_Relatorio.Recebidos)
+        Consultas_Traduzidas_Testes.Servidor(AddressOf Relatorio.Pesquisar_Pedidos, Linhas)
+        Assert.Equal({"10: 0"}, Relatorio.Lista.Select(Function(L) L.Sequencia & ": " & L.Saldo))
     End Sub
 
 End Class

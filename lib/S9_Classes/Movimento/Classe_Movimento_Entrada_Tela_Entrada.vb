@@ -337,12 +337,13 @@ Public Class Classe_Movimento_Entrada_Tela_Entrada
     End Function
 
     ''' <summary>
-    ''' Undoes the purchase order read (Linha) whose goods came in by an entry: it stops counting in the stock and is
-    ''' written so.
+    ''' Undoes the purchase order read (Linha) whose goods came in by an entry: its items read, it stops counting
+    ''' in the stock and is written marked undone (Desefetivado_Estoque), as the partial receipt marks the order it receives.
     ''' </summary>
     Public Sub Desfazer_Pedido_Compra()
         If Linha Is Nothing OrElse Linha.Ordem = 0 Then Throw New Campo_Incorreto("Pedido", "O pedido de compra não foi encontrado.")
-        If Linha.Efetivado_Estoque.GetValueOrDefault() Then Efetiva_Estoque(True, False).Wait()
+        Controlador_Itens.Pesquisar()
+        If Linha.Efetivado_Estoque.GetValueOrDefault() Then Linha.Desefetivado_Estoque = True : Efetiva_Estoque(True, False).Wait()
     End Sub
 
     ''' <summary>

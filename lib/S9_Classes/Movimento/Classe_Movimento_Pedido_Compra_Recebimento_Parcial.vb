@@ -118,6 +118,8 @@ Public Class Classe_Movimento_Pedido_Compra_Recebimento_Parcial
         For i = 0 To Math.Min(Novos.Count, Origens.Count) - 1
             Novos(i).Quantidade = Quantidades(Origens(i))
         Next
+        ' As the order was, the copy counts in the stock, each item with its own quantity.
+        Classe_Movimento.Marcar_Estoque_Efetivado(Retorno.Movimento.Linha, Retorno.Movimento.Controlador_Itens.Lista_Produtos_Sem_Excluidos, True)
         Retorno.Movimento.Calcula_Campos_Totalizadores(Nothing)
         Retorno.Movimento.Gravar()
         Return Retorno

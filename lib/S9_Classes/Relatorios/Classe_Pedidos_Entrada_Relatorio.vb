@@ -119,15 +119,15 @@ Public Class Classe_Pedidos_Entrada_Relatorio
                                    (Fornecedor = 0 OrElse M.Ordem_Cli_For = Fornecedor) AndAlso (Produto = 0 OrElse P.Ordem = Produto)
                              Order By M.Sequencia, I.Numero_Linha
                              Select M.Sequencia, M.Data, Fornecedor_Nome = F.Nome, I.Codigo, I.Nome, I.Quantidade, I.Saldo, I.Preco_Unitario,
-                                    V.Estoque_Efetivado, V.Desefetivado,
+                                    V.Desefetivado,
                                     P.Cod_Fornec1, P.Cod_Fornec2, P.Cod_Fornec3, P.Cod_Fornec4, P.Cod_Fornec5, P.Cod_Fornec6).ToList()
                 Dim Itens = Lidos.Select(Function(L) New Linha_Pedido_Entrada With {
                                              .Sequencia = L.Sequencia,
                                              .Pedido = L.Sequencia & If(L.Data.HasValue, " de " & L.Data.Value.ToString("dd/MM/yyyy"), ""),
                                              .Fornecedor = L.Fornecedor_Nome,
                                              .Codigo = Classe_Pedido_Fornecedor_Relatorio.Codigo_Impresso(L.Codigo, {L.Cod_Fornec1, L.Cod_Fornec2, L.Cod_Fornec3, L.Cod_Fornec4, L.Cod_Fornec5, L.Cod_Fornec6}, Numero),
-                                             .Produto = L.Nome, .Quantidade = L.Quantidade, .Saldo = If(L.Estoque_Efetivado OrElse L.Desefetivado, 0D, L.Quantidade), .Custo_Unitario = L.Preco_Unitario,
-                                             .Total = L.Quantidade * L.Preco_Unitario, .Recebido = L.Estoque_Efetivado, .Cancelado = L.Desefetivado})
+                                             .Produto = L.Nome, .Quantidade = L.Quantidade, .Saldo = If(L.Desefetivado, 0D, L.Quantidade), .Custo_Unitario = L.Preco_Unitario,
+                                             .Total = L.Quantidade * L.Preco_Unitario, .Recebido = L.Desefetivado})
                 Lista = Pedidos(Itens, Tipo, Modelo_Relatorio = 2)
             End Using
         Catch ex As Exception

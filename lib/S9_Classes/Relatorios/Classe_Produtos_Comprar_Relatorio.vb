@@ -185,7 +185,8 @@ Public Class Classe_Produtos_Comprar_Relatorio
                                 Join M In Contexto.Set(Of Movimento)() On I.Ordem_Movimento Equals M.Ordem
                                 Where Not I.Linha_Excluida AndAlso M.Ordem_Filial = Filial AndAlso Not M.Apagado AndAlso Ordens.Contains(I.Ordem_Prod_Serv)
                                 Select I, M
-                    Dim Estoques = (From X In Itens Where X.I.Estoque_Efetivado <> 0
+                    ' A purchase order still to come, confirmed or not, counts among the orders and not in the stock.
+                    Dim Estoques = (From X In Itens Where X.I.Estoque_Efetivado <> 0 AndAlso Not (X.M.Entrada_Saida = Entrada AndAlso Tipos_Pedido.Contains(X.M.Tipo_Operacao))
                                     Group By X.I.Ordem_Prod_Serv Into Estoque = Sum(If(X.M.Entrada_Saida = Entrada, X.I.Estoque_Efetivado, -X.I.Estoque_Efetivado))).
                                    ToDictionary(Function(E) E.Ordem_Prod_Serv.Value, Function(E) E.Estoque)
                     Dim Pedidos As New Dictionary(Of Integer, Decimal)
@@ -193,7 +194,7 @@ Public Class Classe_Produtos_Comprar_Relatorio
                         Pedidos = (From X In Itens
                                    Join V In Contexto.Set(Of View_Movimento_Pesquisa)() On V.Ordem_Movimento Equals X.M.Ordem
                                    Join O In Contexto.Set(Of Operacoes)() On V.Ordem_Operacao Equals O.Ordem
-                                   Where X.M.Entrada_Saida = Entrada AndAlso Tipos_Pedido.Contains(O.Tipo) AndAlso Not V.Estoque_Efetivado AndAlso Not V.Desefetivado AndAlso
+                                   Where X.M.Entrada_Saida = Entrada AndAlso Tipos_Pedido.Contains(O.Tipo) AndAlso Not V.Desefetivado AndAlso
                                          X.M.Data >= Pedidos_De AndAlso X.M.Data < Pedidos_Fim
                                    Group By X.I.Ordem_Prod_Serv Into Saldo = Sum(X.I.Quantidade)).
                                   ToDictionary(Function(P) P.Ordem_Prod_Serv.Value, Function(P) P.Saldo)

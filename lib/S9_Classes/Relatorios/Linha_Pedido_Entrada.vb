@@ -9,7 +9,7 @@ Public Class Linha_Pedido_Entrada
     Public Property Saldo As Decimal
     Public Property Custo_Unitario As Decimal
     Public Property Total As Decimal
-    ''' <summary>The order was received (its stock moved).</summary>
+    ''' <summary>The order's goods came in by an entry (received in part, or imported), which undid the order.</summary>
     Public Property Recebido As Boolean
     ''' <summary>The order was cancelled.</summary>
     Public Property Cancelado As Boolean
