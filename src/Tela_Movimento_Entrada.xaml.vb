@@ -1249,6 +1249,8 @@ Public Class Tela_Movimento_Entrada
                     If Tela_Busca_Padrao.Controlador.Busca_Importacao_Itens Then
 
                         Me.Importar_Itens_Entrada(Tela_Busca_Padrao.Controlador.Controlador_Itens.Lista_Tipo, Tela_Busca_Padrao.Controlador.Controlador_Cli_For.Linha)
+                        ' A merge of purchase orders then offers to undo the order whose items came in.
+                        Me.Validar_Movimento_Importado(Entidade_Selecionada)
 
                     Else
 
@@ -1264,6 +1266,8 @@ Public Class Tela_Movimento_Entrada
                     End If
 
                 End If
+                ' The next search is no merge unless the merge button opens it.
+                _Junta_Pedido_Compra = False
 
             End Sub
 
