@@ -58,7 +58,8 @@ Public Class Conta_Caderno_Manutencao_Testes
     <Fact>
     Public Sub Recebimento_Menor_Fica_Em_Aberto_No_Lancamento_Sem_Nova_Conta_Duas_Vezes()
         ' Caderno 1 of 100,00 received by 60,00, then by 30,00 on the same screen: the settlement has partial receipts off
-        ' (the payment screen announces no new account), confirms the smaller value and leaves the rest on the entry.
+        ' (the payment screen announces no new account), confirms the smaller value and leaves the rest on the entry; the
+        ' second with 10,00 of discount typed on the payment screen, which lowers the entry to 90,00 and closes it.
         Dim Controlador As Classe_Financeiro_Conta_Caderno_Manutencao_v2 = Nothing
         Consultas_Traduzidas_Testes.Servidor(Sub() Controlador = New Classe_Financeiro_Conta_Caderno_Manutencao_v2(Pagar_Receber.Receber, Tela_De_Origem.Manutencao_Contas))
         Dim Pago = 0D
@@ -73,11 +74,14 @@ Public Class Conta_Caderno_Manutencao_Testes
                     Assert.False(Formas.Configuracoes.Permite_Recebimento_Parcial)
                     Formas.Linha.Dinheiro_Valor = Valor
                     Formas.Detalhe_Caixa.Valor_Salvar = 1
+                    If Pago > 0 Then Formas.Desconto = 10D
                     Formas.Confirmar_Recebimento(True)
                     Assert.True(Controlador.Gravar_Baixa().Result)
                 End Sub, New Dictionary(Of String, IEnumerable) From {{"View_Financeiro_Contas_Busca_Conta_Caderno", {Caderno1}}})
             Dim Atualizacao = Servidor.Comandos.Single(Function(C) C.StartsWith("UPDATE [dbo].[View_Financeiro_Contas_Busca_Conta_Caderno]"))
-            Pago = CDec(Servidor.Atualizada("View_Financeiro_Contas_Busca_Conta_Caderno")(Regex.Match(Atualizacao, "\[Valor_Pago\] = (@\d+)").Groups(1).Value))
+            Dim Atualizada = Servidor.Atualizada("View_Financeiro_Contas_Busca_Conta_Caderno")
+            Pago = CDec(Atualizada(Regex.Match(Atualizacao, "\[Valor_Pago\] = (@\d+)").Groups(1).Value))
+            If Valor = 30D Then Assert.Equal(90D, CDec(Atualizada(Regex.Match(Atualizacao, "\[Valor_Base\] = (@\d+)").Groups(1).Value)))
             Assert.DoesNotContain(Servidor.Comandos, Function(C) C.StartsWith("INSERT [dbo].[Financeiro_Contas]("))
         Next
         Assert.Equal(90D, Pago)

@@ -250,6 +250,7 @@ Public Class Classe_Financeiro_Conta_Caderno_Manutencao_v2
         Formas.Ratear_Valores()
         Dim Ordens = Lista_Selecionados.Select(Function(L) L.Ordem).ToList()
         Dim Recebidos = Formas.Lista_Informacoes_Contas.GroupBy(Function(I) I.Ordem_Conta).ToDictionary(Function(G) G.Key, Function(G) G.Sum(Function(I) I.Valor_Recebido))
+        Dim Ajustes = Formas.Lista_Informacoes_Contas.GroupBy(Function(I) I.Ordem_Conta).ToDictionary(Function(G) G.Key, Function(G) G.Sum(Function(I) I.Valor_Devido - I.Valor_Conta))
         Dim Tipo = Tipo_Baixa, Valor = Valor_Baixar, Quantidade = Quantidade_Movida
         Dim Plano = Classe_Financeiro_Credito_Lancamento_Filtro.Ordem_De(Detalhe_Plano_Contas3)
         Dim Data = If(Formas.Data_Recebimento_Pagamento, Date.Today)
@@ -258,7 +259,7 @@ Public Class Classe_Financeiro_Conta_Caderno_Manutencao_v2
                 Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID), Transacao = Contexto.Database.BeginTransaction()
                     Dim Lancamentos = Contexto.Set(Of View_Financeiro_Contas_Busca_Conta_Caderno)().Where(Function(L) Ordens.Contains(L.Ordem)).ToList()
                     If Lancamentos.Count = 0 Then Return False
-                    Baixar_Lancamentos(Lancamentos, Tipo, Valor, Quantidade, Recebidos, Data)
+                    Baixar_Lancamentos(Lancamentos, Tipo, Valor, Quantidade, Recebidos, Data, Ajustes)
                     Dim Primeiro = Lancamentos.First()
                     Dim Registro = Formas.Linha
                     If Registro.Ordem_Cli_For = 0 Then Registro.Ordem_Cli_For = Primeiro.Ordem_Cli_For
@@ -276,11 +277,13 @@ Public Class Classe_Financeiro_Conta_Caderno_Manutencao_v2
     ''' <summary>
     ''' The entries settled by the kind Tipo: a receipt or a tab exit pays each by what the payment gave it (Recebidos,
     ''' by the entry's Ordem), the quantity paid following in proportion; a discount lowers and an addition raises each
-    ''' entry's value by its share of Valor (Partes_Valor); a withdrawal of what the customer did not receive takes Quantidade out of each entry,
+    ''' entry's value by its share of Valor (Partes_Valor), as the discount or adjustment typed on the payment screen (Ajustes) does on a
+    ''' receipt; a withdrawal of what the customer did not receive takes Quantidade out of each entry,
     ''' with its value at the entry's unit value. An entry left with nothing open is closed on Data.
     ''' </summary>
     Public Shared Sub Baixar_Lancamentos(Lancamentos As IList(Of View_Financeiro_Contas_Busca_Conta_Caderno), Tipo As Tipo_Baixa_Conta_Caderno, Valor As Decimal,
-                                         Quantidade As Decimal, Recebidos As IDictionary(Of Integer, Decimal), Data As Date)
+                                         Quantidade As Decimal, Recebidos As IDictionary(Of Integer, Decimal), Data As Date,
+                                         Optional Ajustes As IDictionary(Of Integer, Decimal) = Nothing)
         Dim Partes = Partes_Valor(Lancamentos, Valor)
         For Each Lancamento In Lancamentos
             Select Case Tipo
@@ -292,8 +295,9 @@ Public Class Classe_Financeiro_Conta_Caderno_Manutencao_v2
                     If Lancamento.Qtde_Base <> 0 Then Lancamento.Valor_Base -= Math.Round(Lancamento.Valor_Base * Quantidade / Lancamento.Qtde_Base, 2)
                     Lancamento.Qtde_Base -= Quantidade
                 Case Else
-                    Dim Recebido As Decimal
+                    Dim Recebido, Ajuste As Decimal
                     If Recebidos.TryGetValue(Lancamento.Ordem, Recebido) Then Lancamento.Valor_Pago += Recebido
+                    If Ajustes IsNot Nothing AndAlso Ajustes.TryGetValue(Lancamento.Ordem, Ajuste) Then Lancamento.Valor_Base += Ajuste
                     Lancamento.Qtde_Paga = If(Lancamento.Valor_Base = 0, Lancamento.Qtde_Base, Math.Min(Lancamento.Qtde_Base, Math.Round(Lancamento.Qtde_Base * Lancamento.Valor_Pago / Lancamento.Valor_Base, 2)))
             End Select
             If Lancamento.Valor_Pago >= Lancamento.Valor_Base Then
