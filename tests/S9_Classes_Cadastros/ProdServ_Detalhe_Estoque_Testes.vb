@@ -40,4 +40,24 @@ Public Class ProdServ_Detalhe_Estoque_Testes
         Assert.Single(Servidor.Comandos, Function(C) C.StartsWith("INSERT [dbo].[View_Prod_Serv_Estoque_Min_Ideal]"))
     End Sub
 
+    ''' <summary>
+    ''' A purchase order typed or confirmed (its stock effected) and not received is pending, in the product stock's list of
+    ''' pending purchase orders and in the pending orders notice; an order undone by the entry its goods came in by is not.
+    ''' </summary>
+    <Fact>
+    Public Sub Pedido_De_Compra_Confirmado_E_Nao_Recebido_Segue_Pendente()
+        Dim Pedido = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Entrada.Pedido_Compra))
+        Dim Lista = Consultas_Traduzidas_Testes.Comandos(Sub() Call New Classe_ProdServ_Detalhe_Estoque().Pesquisar_Movimento(3, Pedido, 5, 0, 0, 0, False)).First()
+        Assert.Contains("[Desefetivado_Estoque]", Lista.Substring(Lista.IndexOf("WHERE")))
+        Dim Filtro As System.Linq.Expressions.LambdaExpression = Nothing
+        Consultas_Traduzidas_Testes.Servidor(Sub()
+                                                 Using Contexto As New S9DbContext(Sem_Servidor.Conexao)
+                                                     Dim Consulta = DirectCast(New Classe_Aviso_Pedidos_Pendentes().Monta_Query_Pro(Contexto).Expression, System.Linq.Expressions.MethodCallExpression)
+                                                     Filtro = DirectCast(DirectCast(Consulta.Arguments(0), System.Linq.Expressions.MethodCallExpression).Arguments(1), System.Linq.Expressions.UnaryExpression).Operand
+                                                 End Using
+                                             End Sub)
+        Dim Pendente = Function(Efetivado As Boolean, Desefetivado As Boolean) CBool(Filtro.Compile().DynamicInvoke(New View_Movimento_Pesquisa With {.Ordem_Filial = 3, .Tipo = Pedido, .Estoque_Efetivado = Efetivado, .Desefetivado = Desefetivado}))
+        Assert.Equal({True, True, False}, {Pendente(False, False), Pendente(True, False), Pendente(True, True)})
+    End Sub
+
 End Class

@@ -3,8 +3,8 @@ Imports S9_Ambiente.Enumerador
 Imports S9_Classe_Dados
 
 ''' <summary>
-''' The purchase orders of the branch not received yet (stock not effected, not undone), the oldest first: the pending
-''' orders notice. Aviso_Primario holds the orders found; Pesquisar_Dados_Grid also lists them in Lista.
+''' The purchase orders of the branch not received yet (typed or confirmed, not undone by the entry their goods came
+''' in by), the oldest first: the pending orders notice. Aviso_Primario holds the orders found; Pesquisar_Dados_Grid also lists them in Lista.
 ''' </summary>
 Public Class Classe_Aviso_Pedidos_Pendentes
     Inherits Classe_Aviso_Lista(Of View_Movimento_Pesquisa)
@@ -19,7 +19,7 @@ Public Class Classe_Aviso_Pedidos_Pendentes
         Dim Tipos = {Operacao_Entrada.Pedido_Compra, Operacao_Entrada.Pedido_de_Compra}.Select(Function(T) CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(T))).ToList()
         Dim Filial = Ordem_Filial_Atual()
         Return Contexto_Pesquisa.Set(Of View_Movimento_Pesquisa)().
-            Where(Function(M) M.Ordem_Filial = Filial AndAlso Tipos.Contains(M.Tipo) AndAlso Not M.Estoque_Efetivado AndAlso Not M.Desefetivado).
+            Where(Function(M) M.Ordem_Filial = Filial AndAlso Tipos.Contains(M.Tipo) AndAlso Not M.Desefetivado).
             OrderBy(Function(M) M.Data)
     End Function
 
