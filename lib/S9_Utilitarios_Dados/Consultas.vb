@@ -34,8 +34,12 @@ Friend Module Consultas
         End Try
         If Convertido Is Nothing AndAlso P.PropertyType.IsValueType AndAlso Nullable.GetUnderlyingType(P.PropertyType) Is Nothing Then Return Function(X As T) False
         Dim Parametro = Expression.Parameter(GetType(T), "X")
+        Dim Lido As Expression = Expression.Property(Parametro, P)
+        ' A number given for a text code (the screens hand CInt of the code shown) is that code with or without leading
+        ' zeros: 1 finds "001" (its zeros made spaces, those on the left trimmed, the rest made zeros again).
+        If Tipo_Base Is GetType(String) AndAlso IsNumeric(Valor) AndAlso Not TypeOf Valor Is String Then Lido = Expression.Call(Expression.Call(Expression.Call(Lido, "Replace", Nothing, Expression.Constant("0"), Expression.Constant(" ")), "TrimStart", Nothing, Expression.NewArrayInit(GetType(Char))), "Replace", Nothing, Expression.Constant(" "), Expression.Constant("0"))
         Dim Constante As Expression = Expression.Constant(Convertido, P.PropertyType)
-        Return Expression.Lambda(Of Func(Of T, Boolean))(Expression.Equal(Expression.Property(Parametro, P), Constante), Parametro)
+        Return Expression.Lambda(Of Func(Of T, Boolean))(Expression.Equal(Lido, Constante), Parametro)
     End Function
 
     ''' <summary>

@@ -48,4 +48,14 @@ Public Class Caixa_Relatorio_Testes
         Assert.Contains(CObj(2), Servidor.Valores(Buscas(1)).Values)
     End Sub
 
+    ''' <summary>The register's magnifier hands the branch on as a number (CInt of the code shown): 1 is the branch "001" too.</summary>
+    <Fact>
+    Public Sub Filial_Dada_Como_Numero_E_Procurada_Sem_Os_Zeros_A_Esquerda()
+        Dim Comandos = Consultas_Traduzidas_Testes.Comandos(Sub()
+                                                                Dim Relatorio As New Classe_Caixa_Relatorio
+                                                                Relatorio.Detalhe_Filial.Valor_Chave = CInt("001")
+                                                            End Sub)
+        Assert.Contains("N'1' = (REPLACE(LTRIM(REPLACE([Extent1].[Codigo], N'0', N' ')), N' ', N'0'))", Assert.Single(Comandos, Function(C) C.Contains("[dbo].[Filiais]")))
+    End Sub
+
 End Class
