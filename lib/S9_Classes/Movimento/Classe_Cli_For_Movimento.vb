@@ -114,17 +114,17 @@ Public Class Classe_Cli_For_Movimento
         End Get
     End Property
 
-    ''' <summary>How many sales orders the customer has open (orders whose goods were neither delivered nor the order undone).</summary>
+    ''' <summary>How many sales orders the customer has open (orders, typed or confirmed, whose goods were neither delivered nor the order undone).</summary>
     Public ReadOnly Property Encomendas_Abertas As Integer
         Get
-            Return Movimentos_Abertos(Codigos(Operacao_Saida.Pedido_Venda, Operacao_Saida.PEDIDO_DE_VENDA))
+            Return Movimentos_Abertos(Codigos(Operacao_Saida.Pedido_Venda, Operacao_Saida.PEDIDO_DE_VENDA), True)
         End Get
     End Property
 
-    ''' <summary>How many purchase orders the supplier has open (neither received nor undone).</summary>
+    ''' <summary>How many purchase orders the supplier has open (typed or confirmed, neither received nor undone).</summary>
     Public ReadOnly Property Pedidos_Abertos As Integer
         Get
-            Return Movimentos_Abertos(Codigos(Operacao_Entrada.Pedido_Compra, Operacao_Entrada.Pedido_de_Compra))
+            Return Movimentos_Abertos(Codigos(Operacao_Entrada.Pedido_Compra, Operacao_Entrada.Pedido_de_Compra), True)
         End Get
     End Property
 
@@ -132,13 +132,13 @@ Public Class Classe_Cli_For_Movimento
         Return Tipos.Select(Function(T) CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(T))).ToList()
     End Function
 
-    ''' <summary>How many movements of Linha of the operation kinds given are still open (stock not effected, not undone).</summary>
-    Private Function Movimentos_Abertos(Tipos As List(Of String)) As Integer
+    ''' <summary>How many movements of Linha of the operation kinds given are still open (stock not effected, unless Confirmados, an order confirmed being open till its goods go; not undone).</summary>
+    Private Function Movimentos_Abertos(Tipos As List(Of String), Optional Confirmados As Boolean = False) As Integer
         If Linha Is Nothing OrElse Linha.Ordem = 0 Then Return 0
         Dim Ordem_Cli_For = Linha.Ordem
         Using Contexto As New S9DbContext(S9DbContext.Conexao)
             Return Contexto.Set(Of View_Movimento_Pesquisa)().Count(Function(M) M.Ordem_Cli_For = Ordem_Cli_For AndAlso Tipos.Contains(M.Tipo) AndAlso
-                                                                        Not M.Estoque_Efetivado AndAlso Not M.Desefetivado)
+                                                                        (Confirmados OrElse Not M.Estoque_Efetivado) AndAlso Not M.Desefetivado)
         End Using
     End Function
 

@@ -118,7 +118,7 @@ Public Class Classe_Pedido_Fornecedor_Relatorio
                              Join I In Contexto.Set(Of View_Movimento_Prod_Serv)() On I.Ordem_Movimento Equals M.Ordem
                              Join P In Contexto.Set(Of Prod_Serv)() On I.Ordem_Prod_Serv Equals CType(P.Ordem, Integer?)
                              Where M.Entrada_Saida = Entrada AndAlso Tipos_Pedido.Contains(O.Tipo) AndAlso Not M.Apagado AndAlso
-                                   Not V.Estoque_Efetivado AndAlso Not V.Desefetivado AndAlso Not I.Linha_Excluida AndAlso
+                                   Not V.Desefetivado AndAlso Not I.Linha_Excluida AndAlso
                                    M.Ordem_Cli_For = Fornecedor AndAlso (Filial = 0 OrElse M.Ordem_Filial = Filial)
                              Order By M.Sequencia, I.Numero_Linha
                              Select M.Sequencia, M.Data, Ordem_Prod_Serv = P.Ordem, I.Codigo, I.Nome, I.Quantidade, I.Saldo, I.Preco_Unitario,
