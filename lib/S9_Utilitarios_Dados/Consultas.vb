@@ -38,7 +38,7 @@ Friend Module Consultas
         ' A number given for a text code (the screens hand CInt of the code shown) is that code with or without leading
         ' zeros: 1 finds "001" (its zeros made spaces, those on the left trimmed, the rest made zeros again).
         If Tipo_Base Is GetType(String) AndAlso IsNumeric(Valor) AndAlso Not TypeOf Valor Is String Then Lido = Expression.Call(Expression.Call(Expression.Call(Lido, "Replace", Nothing, Expression.Constant("0"), Expression.Constant(" ")), "TrimStart", Nothing, Expression.NewArrayInit(GetType(Char))), "Replace", Nothing, Expression.Constant(" "), Expression.Constant("0"))
-        Dim Constante As Expression = Expression.Constant(Convertido, P.PropertyType)
+        Dim Constante As Expression = Parametro_Valor(Convertido, P.PropertyType)
         Return Expression.Lambda(Of Func(Of T, Boolean))(Expression.Equal(Lido, Constante), Parametro)
     End Function
 
@@ -59,7 +59,7 @@ Friend Module Consultas
                 Dim Acesso = Expression.Property(Parametro, P)
                 Dim Metodo = GetType(String).GetMethod(If(Do_Inicio, "StartsWith", "Contains"), {GetType(String)})
                 Condicao = Expression.AndAlso(Expression.NotEqual(Acesso, Expression.Constant(Nothing, GetType(String))),
-                                              Expression.Call(Acesso, Metodo, Expression.Constant(Texto)))
+                                              Expression.Call(Acesso, Metodo, Parametro_Valor(Texto, GetType(String))))
             Else
                 Dim Tipo_Base = If(Nullable.GetUnderlyingType(P.PropertyType), P.PropertyType)
                 If Tipo_Base.IsPrimitive OrElse Tipo_Base Is GetType(Decimal) Then
@@ -67,7 +67,7 @@ Friend Module Consultas
                     If Decimal.TryParse(Texto, Numero) Then
                         Try
                             Dim Valor = Convert.ChangeType(Numero, Tipo_Base)
-                            Condicao = Expression.Equal(Expression.Property(Parametro, P), Expression.Constant(Valor, P.PropertyType))
+                            Condicao = Expression.Equal(Expression.Property(Parametro, P), Parametro_Valor(Valor, P.PropertyType))
                         Catch ex As Exception
                         End Try
                     End If
@@ -78,6 +78,12 @@ Friend Module Consultas
         Next
         If Corpo Is Nothing Then Return Nothing
         Return Expression.Lambda(Of Func(Of T, Boolean))(Corpo, Parametro)
+    End Function
+
+    ''' <summary>Valor, of type Tipo, as a query parameter (read from a box, as a captured value is), not written into the SQL.</summary>
+    Private Function Parametro_Valor(Valor As Object, Tipo As Type) As Expression
+        Dim Caixa = Activator.CreateInstance(GetType(Runtime.CompilerServices.StrongBox(Of )).MakeGenericType(Tipo), {Valor})
+        Return Expression.Field(Expression.Constant(Caixa), "Value")
     End Function
 
     ''' <summary>The query filtered by each condition given (Nothing ones skipped).</summary>

@@ -51,11 +51,13 @@ Public Class Caixa_Relatorio_Testes
     ''' <summary>The register's magnifier hands the branch on as a number (CInt of the code shown): 1 is the branch "001" too.</summary>
     <Fact>
     Public Sub Filial_Dada_Como_Numero_E_Procurada_Sem_Os_Zeros_A_Esquerda()
-        Dim Comandos = Consultas_Traduzidas_Testes.Comandos(Sub()
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(Sub()
                                                                 Dim Relatorio As New Classe_Caixa_Relatorio
                                                                 Relatorio.Detalhe_Filial.Valor_Chave = CInt("001")
                                                             End Sub)
-        Assert.Contains("N'1' = (REPLACE(LTRIM(REPLACE([Extent1].[Codigo], N'0', N' ')), N' ', N'0'))", Assert.Single(Comandos, Function(C) C.Contains("[dbo].[Filiais]")))
+        Dim Indice = Servidor.Comandos.FindIndex(Function(C) C.Contains("[dbo].[Filiais]"))
+        Assert.Contains("(REPLACE(LTRIM(REPLACE([Extent1].[Codigo], N'0', N' ')), N' ', N'0')) = @p__linq__0", Servidor.Comandos(Indice))
+        Assert.Equal("1", Servidor.Valores(Indice)("@p__linq__0"))
     End Sub
 
 End Class
