@@ -440,8 +440,10 @@ Public Class JaltaRioClasse_Dados(Of Entidade As {Class, New}, Contexto As DbCon
 
         Dim Tipo_Chave = If(Nullable.GetUnderlyingType(Chave.PropertyType), Chave.PropertyType)
         Dim Parametro = Expression.Parameter(GetType(Entidade), "E")
+        ' The key held in a field, as a captured variable is, so that Entity Framework sends it as a parameter.
+        Dim Caixa = Activator.CreateInstance(GetType(Runtime.CompilerServices.StrongBox(Of )).MakeGenericType(Tipo_Chave), Convert.ChangeType(Valor, Tipo_Chave))
         Dim Comparacao = Expression.Equal(Expression.Property(Parametro, Chave),
-                                          Expression.Convert(Expression.Constant(Convert.ChangeType(Valor, Tipo_Chave)), Chave.PropertyType))
+                                          Expression.Convert(Expression.Field(Expression.Constant(Caixa), "Value"), Chave.PropertyType))
         Return Expression.Lambda(Of Func(Of Entidade, Boolean))(Comparacao, Parametro)
     End Function
 

@@ -36,7 +36,8 @@ Public Class Financeiro_Ver_Plano_Contas_Testes
                                                                 Contas.Detalhe_Plano_Contas1.Valor_Salvar = 2
                                                                 Contas.Gravar_Linha()
                                                             End Sub)
-        Assert.Contains(Servidor.Comandos, Function(C) C.Contains("WHERE N'3' = [Extent1].[Codigo]"))
+        Dim Busca = Servidor.Comandos.FindIndex(Function(C) C.Contains("WHERE ([Extent1].[Codigo] = @p__linq__0)"))
+        Assert.Equal("3", Servidor.Valores(Busca)("@p__linq__0"))
         Assert.Equal({"3", "Impostos"}, {"Codigo", "Nome"}.Select(Function(C) Servidor.Inserida("Plano_Contas2")(C)))
 
         ' The list shows the accounts the search reads, by members they have.

@@ -31,8 +31,10 @@ Public MustInherit Class Classe_Financeiro_Cadastro_Base(Of T As {Class, New})
         Dim Tipo = If(Nullable.GetUnderlyingType(Propriedade.PropertyType), Propriedade.PropertyType)
         Dim Convertido As Object = If(Tipo Is GetType(String), CStr(Valor).Trim(), Convert.ChangeType(Valor, Tipo))
         Dim P = Expression.Parameter(GetType(T), "L")
+        ' The value held in a field, as a captured variable is, so that Entity Framework sends it as a parameter.
+        Dim Caixa = Activator.CreateInstance(GetType(Runtime.CompilerServices.StrongBox(Of )).MakeGenericType(Tipo), Convertido)
         Return Expression.Lambda(Of Func(Of T, Boolean))(
-            Expression.Equal(Expression.Property(P, Propriedade), Expression.Convert(Expression.Constant(Convertido), Propriedade.PropertyType)), P)
+            Expression.Equal(Expression.Property(P, Propriedade), Expression.Convert(Expression.Field(Expression.Constant(Caixa), "Value"), Propriedade.PropertyType)), P)
     End Function
 
     Private Function Valor_Campo(Linha As T, Campo As String) As Object
@@ -161,10 +163,12 @@ Public MustInherit Class Classe_Financeiro_Cadastro_Base(Of T As {Class, New})
         Dim Codigo = Expression.Property(P, "Codigo")
         If Not String.IsNullOrWhiteSpace(Texto) Then
             Dim Nome = Expression.Property(P, "Nome")
-            Dim Contem = Expression.Call(Nome, GetType(String).GetMethod("Contains", {GetType(String)}), Expression.Constant(Texto.Trim()))
+            ' The text held in a field, as a captured variable is, so that Entity Framework sends it as a parameter.
+            Dim Procurado = Expression.Field(Expression.Constant(New Runtime.CompilerServices.StrongBox(Of String)(Texto.Trim())), "Value")
+            Dim Contem = Expression.Call(Nome, GetType(String).GetMethod("Contains", {GetType(String)}), Procurado)
             Dim Condicao As Expression = Contem
             If Codigo.Type Is GetType(String) Then
-                Condicao = Expression.OrElse(Contem, Expression.Equal(Codigo, Expression.Constant(Texto.Trim())))
+                Condicao = Expression.OrElse(Contem, Expression.Equal(Codigo, Procurado))
             End If
             Consulta = Consulta.Where(Expression.Lambda(Of Func(Of T, Boolean))(Condicao, P))
         End If

@@ -193,7 +193,7 @@ Public Class Classe_Escritorio_Seguranca(Of Tipo_Grupo As {Class, New, ITipoDeta
     ''' <summary>The rows of the record Ordem_Pai (built by name: the row types are only known as type parameters).</summary>
     Private Function Do_Pai(Of T)() As Expression(Of Func(Of T, Boolean))
         Dim Linha = Expression.Parameter(GetType(T), "Linha")
-        Return Expression.Lambda(Of Func(Of T, Boolean))(Expression.Equal(Expression.Property(Linha, "Ordem_Pai"), Expression.Constant(Ordem_Pai)), Linha)
+        Return Expression.Lambda(Of Func(Of T, Boolean))(Expression.Equal(Expression.Property(Linha, "Ordem_Pai"), Expression.Property(Expression.Constant(Me), "Ordem_Pai")), Linha)
     End Function
 
 End Class
