@@ -42,13 +42,18 @@ Public Class ProdServ_Detalhe_Estoque_Testes
 
     ''' <summary>
     ''' A purchase order typed or confirmed (its stock effected) and not received is pending, in the product stock's list of
-    ''' pending purchase orders and in the pending orders notice; an order undone by the entry its goods came in by is not.
+    ''' pending purchase orders (and a sales order not delivered in its list of sales orders) and in the pending orders
+    ''' notice; an order undone by the movement its goods went by is not.
     ''' </summary>
     <Fact>
     Public Sub Pedido_De_Compra_Confirmado_E_Nao_Recebido_Segue_Pendente()
         Dim Pedido = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Entrada.Pedido_Compra))
-        Dim Lista = Consultas_Traduzidas_Testes.Comandos(Sub() Call New Classe_ProdServ_Detalhe_Estoque().Pesquisar_Movimento(3, Pedido, 5, 0, 0, 0, False)).First()
-        Assert.Contains("[Desefetivado_Estoque]", Lista.Substring(Lista.IndexOf("WHERE")))
+        For Each Codigo In {Pedido, CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Operacao_Saida.Pedido_Venda))}
+            ' The order's own rule chosen (the query's switch sent True): not undone, instead of not effected.
+            Dim Lista = Consultas_Traduzidas_Testes.Servidor(Sub() Call New Classe_ProdServ_Detalhe_Estoque().Pesquisar_Movimento(3, Codigo, 5, 0, 0, 0, False))
+            Assert.Contains("[Desefetivado_Estoque]", Lista.Comandos.First().Substring(Lista.Comandos.First().IndexOf("WHERE")))
+            Assert.Contains(True, Lista.Valores.First().Values)
+        Next
         Dim Filtro As System.Linq.Expressions.LambdaExpression = Nothing
         Consultas_Traduzidas_Testes.Servidor(Sub()
                                                  Using Contexto As New S9DbContext(Sem_Servidor.Conexao)

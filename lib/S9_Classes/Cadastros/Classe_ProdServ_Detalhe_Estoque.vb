@@ -78,11 +78,11 @@ Public Class Classe_ProdServ_Detalhe_Estoque
     ''' <summary>
     ''' Lists in Controlador_Movimentos the items of the product (colour, size, edition) in the branch's movements whose
     ''' stock is not effected yet, of the operations of kind Operacao_Codigo; Expedicao: of any exit operation (awaiting
-    ''' dispatch). Purchase orders: those typed or confirmed and not received (not undone by the entry their goods came in by).
+    ''' dispatch). Purchase and sales orders: those typed or confirmed and not received or delivered (not undone by the movement their goods went by).
     ''' </summary>
     Public Sub Pesquisar_Movimento(Ordem_Filial As Integer, Operacao_Codigo As String, Ordem_Prod_Serv As Integer, Ordem_Cor As Integer, Ordem_Tamanho As Integer, Ordem_Edicao As Integer, Expedicao As Boolean)
         Dim Saida = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Operacao.Saida))
-        Dim Pedido = Operacao_Codigo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(Enumerador.Operacao_Entrada.Pedido_Compra))
+        Dim Pedido = {Enumerador.Operacao_Entrada.Pedido_Compra, Enumerador.Operacao_Saida.Pedido_Venda}.Any(Function(T) Operacao_Codigo = CStr(JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(T)))
         Using Contexto = S9DbContext.Conectar(Conexao, Caminho_ArqID)
             Controlador_Movimentos = Linhas_Movimento(Contexto, Itens_Do_Produto(Contexto, Ordem_Prod_Serv, Ordem_Filial).
                 Where(Function(I) If(Pedido, Not I.Movimento.Desefetivado_Estoque, I.Item.Estoque_Efetivado = 0) AndAlso I.Item.Ordem_Cor = Ordem_Cor AndAlso I.Item.Ordem_Tamanho = Ordem_Tamanho AndAlso I.Item.Ordem_Edicao = Ordem_Edicao AndAlso
