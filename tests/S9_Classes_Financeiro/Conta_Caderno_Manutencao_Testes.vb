@@ -59,7 +59,8 @@ Public Class Conta_Caderno_Manutencao_Testes
     Public Sub Recebimento_Menor_Fica_Em_Aberto_No_Lancamento_Sem_Nova_Conta_Duas_Vezes()
         ' Caderno 1 of 100,00 received by 60,00, then by 30,00 on the same screen: the settlement has partial receipts off
         ' (the payment screen announces no new account), confirms the smaller value and leaves the rest on the entry; the
-        ' second with 10,00 of discount typed on the payment screen, which lowers the entry to 90,00 and closes it.
+        ' second with 10,00 of discount typed on the payment screen, which lowers the entry to 90,00 and closes it. Each
+        ' settlement is written for what came in, so the cash register report counts no other form.
         Dim Controlador As Classe_Financeiro_Conta_Caderno_Manutencao_v2 = Nothing
         Consultas_Traduzidas_Testes.Servidor(Sub() Controlador = New Classe_Financeiro_Conta_Caderno_Manutencao_v2(Pagar_Receber.Receber, Tela_De_Origem.Manutencao_Contas))
         Dim Pago = 0D
@@ -78,6 +79,7 @@ Public Class Conta_Caderno_Manutencao_Testes
                     Formas.Confirmar_Recebimento(True)
                     Assert.True(Controlador.Gravar_Baixa().Result)
                 End Sub, New Dictionary(Of String, IEnumerable) From {{"View_Financeiro_Contas_Busca_Conta_Caderno", {Caderno1}}})
+            Assert.Equal(Valor, CDec(Servidor.Inserida("Financeiro_Formas_Recebimento_Pagamento_v2")("Valor_Total")))
             Dim Atualizacao = Servidor.Comandos.Single(Function(C) C.StartsWith("UPDATE [dbo].[View_Financeiro_Contas_Busca_Conta_Caderno]"))
             Dim Atualizada = Servidor.Atualizada("View_Financeiro_Contas_Busca_Conta_Caderno")
             Pago = CDec(Atualizada(Regex.Match(Atualizacao, "\[Valor_Pago\] = (@\d+)").Groups(1).Value))

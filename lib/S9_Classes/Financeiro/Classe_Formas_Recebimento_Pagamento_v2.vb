@@ -69,7 +69,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
     ''' <summary>The due date and description of that new account (the partial panel's Vencimento and description).</summary>
     Public Property Vencimento_Parcial As Date?
     Public Property Descricao_Parcial As String
-    ''' <summary>What a smaller receipt leaves stays open on the accounts settled (a tab account's entries): taken with partial receipts off.</summary>
+    ''' <summary>What a smaller receipt leaves stays open on the accounts settled (a tab account's entries), the settlement written for what came in: taken with partial receipts off.</summary>
     Public Property Resto_Fica_Nas_Contas As Boolean
 
     ''' <summary>
@@ -652,7 +652,7 @@ Public Class Classe_Formas_Recebimento_Pagamento_v2
         _Linha.Desconto = _Desconto
         _Linha.Ajuste = _Ajuste
         _Linha.Troco = Troco
-        _Linha.Valor_Total = Total_Geral
+        _Linha.Valor_Total = If(Resto_Fica_Nas_Contas, Total_Geral - Valor_Faltante, Total_Geral)
     End Sub
 
     ''' <summary>
