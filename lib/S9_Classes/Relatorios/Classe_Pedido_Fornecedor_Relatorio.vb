@@ -143,7 +143,7 @@ Public Class Classe_Pedido_Fornecedor_Relatorio
                                          Return New Linha_Pedido_Fornecedor With {
                                              .Pedido = L.Sequencia & If(L.Data.HasValue, " de " & L.Data.Value.ToString("dd/MM/yyyy"), ""),
                                              .Codigo = Codigo_Impresso(L.Codigo, {L.Cod_Fornec1, L.Cod_Fornec2, L.Cod_Fornec3, L.Cod_Fornec4, L.Cod_Fornec5, L.Cod_Fornec6}, Numero),
-                                             .Produto = L.Nome, .Quantidade = L.Quantidade, .Saldo = L.Saldo, .Custo_Unitario = Custo, .Total = L.Quantidade * Custo}
+                                             .Produto = L.Nome, .Quantidade = L.Quantidade, .Saldo = L.Quantidade, .Custo_Unitario = Custo, .Total = L.Quantidade * Custo}
                                      End Function).ToList()
             End Using
         Catch ex As Exception
