@@ -38,7 +38,7 @@ Public Class Pedido_Fornecedor_Relatorio_Testes
     Public Sub Pedido_Aberto_Tem_A_Receber_Toda_A_Quantidade()
         Dim Relatorio As New Classe_Pedido_Fornecedor_Relatorio
         Dim Pedido = Function(Sequencia As Integer, Quantidade As Decimal) New With {
-            .Sequencia = Sequencia, .Data = CType(#12/20/2026#, Date?), .Ordem = 1, .Codigo = "P1", .Nome = "P1", .Quantidade = Quantidade, .Saldo = 0D,
+            .Sequencia = Sequencia, .Data = CType(#12/20/2026#, Date?), .Ordem = 1, .Codigo = "P1", .Nome = "P1", .Quantidade = Quantidade,
             .Preco_Unitario = 2D, .Cod_Fornec1 = "", .Cod_Fornec2 = "", .Cod_Fornec3 = "", .Cod_Fornec4 = "", .Cod_Fornec5 = "", .Cod_Fornec6 = ""}
         Dim Pesquisar = Function(Fornecedor As Integer, Pedidos As IEnumerable)
                             Consultas_Traduzidas_Testes.Servidor(Sub()

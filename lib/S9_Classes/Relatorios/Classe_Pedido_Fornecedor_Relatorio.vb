@@ -121,7 +121,7 @@ Public Class Classe_Pedido_Fornecedor_Relatorio
                                    Not V.Desefetivado AndAlso Not I.Linha_Excluida AndAlso
                                    M.Ordem_Cli_For = Fornecedor AndAlso (Filial = 0 OrElse M.Ordem_Filial = Filial)
                              Order By M.Sequencia, I.Numero_Linha
-                             Select M.Sequencia, M.Data, Ordem_Prod_Serv = P.Ordem, I.Codigo, I.Nome, I.Quantidade, I.Saldo, I.Preco_Unitario,
+                             Select M.Sequencia, M.Data, Ordem_Prod_Serv = P.Ordem, I.Codigo, I.Nome, I.Quantidade, I.Preco_Unitario,
                                     P.Cod_Fornec1, P.Cod_Fornec2, P.Cod_Fornec3, P.Cod_Fornec4, P.Cod_Fornec5, P.Cod_Fornec6).ToList()
                 Dim Ultimos As New Dictionary(Of Integer, Decimal)
                 If Atualizar AndAlso Lidos.Count > 0 Then
