@@ -319,7 +319,8 @@ Public Class Recebimento_Pagamento_Testes
 
     ''' <summary>
     ''' A partial settlement's new account of the rest falls due on the date typed on the partial panel, with the
-    ''' description typed there; the panel refuses a blank due date under its "Vencimento".
+    ''' description typed there; the panel refuses a blank due date under its "Vencimento". The settlement is written for what
+    ''' came in, so the cash register report counts the rest, open in the new account, as no other form.
     ''' </summary>
     <Fact>
     Public Sub Baixa_Parcial_Gera_A_Nova_Conta_Com_O_Vencimento_E_A_Descricao_Do_Painel()
@@ -344,6 +345,7 @@ Public Class Recebimento_Pagamento_Testes
             End Sub, New Dictionary(Of String, IEnumerable) From {{"Financeiro_Contas", {B}}})
         Dim Nova = Servidor.Inserida("Financeiro_Contas")
         Assert.Equal({CObj(50D), Date.Today.AddDays(30), "Saldo conta B"}, {Nova("Valor_Total"), Nova("Data_Vencimento"), Nova("Descricao")})
+        Assert.Equal(150D, CDec(Servidor.Inserida("Financeiro_Formas_Recebimento_Pagamento_v2")("Valor_Total")))
     End Sub
 
     ''' <summary>

@@ -89,7 +89,7 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
     ''' Settles the accounts chosen (clientes_Select, IFinanceiro_Contas) with Formas_Recebimento_Pagamento: checks
     ''' it (Confirmar_Recebimento), shares it among them (Ratear_Valores) and writes, in one save, each account's
     ''' interest, fine, discount and what was paid of it (settled when paid in full; when paid in part, settled for
-    ''' that part with a new open account of the rest, related to it), the settlement with its cheques, card slips
+    ''' that part with a new open account of the rest, related to it), the settlement (for what was paid) with its cheques, card slips
     ''' and installments, the new open accounts those make (described by the settlement's Descricao_Contas and
     ''' credited to its sellers when it has them; its installments renegotiate the accounts settled, Agrupar_Renegociacao) and
     ''' what it takes and gives besides (Gravar_Lancamentos: credit used,
@@ -146,6 +146,8 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
                 If Not Recebeu Then Return False
 
                 Dim Registro = Formas.Linha
+                ' What stays open in the new accounts came in or went out in no form.
+                Registro.Valor_Total -= Restantes.Sum(Function(C) C.Valor_Total)
                 Dim Cliente = If(Registro.Ordem_Cli_For <> 0, Registro.Ordem_Cli_For, Primeira.Ordem_Cli_For)
                 Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Add(Registro)
                 Contexto.SaveChanges()
