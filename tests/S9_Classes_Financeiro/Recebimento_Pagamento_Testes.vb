@@ -349,6 +349,32 @@ Public Class Recebimento_Pagamento_Testes
     End Sub
 
     ''' <summary>
+    ''' A part paid of two accounts that settles only part of the first, the second staying open as it was, writes the
+    ''' payment for what went out, so the cash register report shows none of the rest as another form.
+    ''' </summary>
+    <Fact>
+    Public Sub Pagamento_Parcial_De_Duas_Contas_Grava_So_O_Que_Foi_Pago()
+        Dim A = Credito(4, 100D, Pagar_Receber.Pagar), B = Credito(5, 50D, Pagar_Receber.Pagar)
+        A.Ordem_Cli_For = 7
+        B.Ordem_Cli_For = 7
+        A.Data_Vencimento = Date.Today
+        B.Data_Vencimento = Date.Today.AddDays(5)
+        Dim Servidor = Consultas_Traduzidas_Testes.Servidor(
+            Sub()
+                Dim Manutencao As New Classe_Financeiro_Contas_Manutencao_v2(Pagar_Receber.Pagar, Tela_De_Origem.Manutencao_Contas)
+                Dim Formas = Manutencao.Formas_Recebimento_Pagamento
+                Formas.Insere_Conta_Forma_Pagamento({A, B})
+                Formas.Detalhe_Caixa.Desabilita_Buscas = True
+                Formas.Detalhe_Caixa.Valor_Salvar = 1
+                Formas.Linha.Dinheiro_Valor = 30D
+                Formas.Vencimento_Parcial = Date.Today.AddDays(30)
+                Assert.True(Manutencao.Receber({A, B}).Result)
+            End Sub, New Dictionary(Of String, IEnumerable) From {{"Financeiro_Contas", {A, B}}})
+        Assert.Equal(70D, CDec(Servidor.Inserida("Financeiro_Contas")("Valor_Total")))
+        Assert.Equal(30D, CDec(Servidor.Inserida("Financeiro_Formas_Recebimento_Pagamento_v2")("Valor_Total")))
+    End Sub
+
+    ''' <summary>
     ''' Accounts paid in new installments are renegotiated: the installments are of the person of the accounts paid (the
     ''' settlement names none) and make one group with them, the first installment's; a cheque of the settlement does not.
     ''' </summary>

@@ -146,8 +146,8 @@ Public Class Classe_Financeiro_Contas_Manutencao_v2
                 If Not Recebeu Then Return False
 
                 Dim Registro = Formas.Linha
-                ' What stays open in the new accounts came in or went out in no form.
-                Registro.Valor_Total -= Restantes.Sum(Function(C) C.Valor_Total)
+                ' What stays open, in the new accounts or in accounts the part paid did not reach, came in or went out in no form.
+                Registro.Valor_Total -= Formas.Valor_Faltante
                 Dim Cliente = If(Registro.Ordem_Cli_For <> 0, Registro.Ordem_Cli_For, Primeira.Ordem_Cli_For)
                 Contexto.Set(Of Financeiro_Formas_Recebimento_Pagamento_v2)().Add(Registro)
                 Contexto.SaveChanges()
