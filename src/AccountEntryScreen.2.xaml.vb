@@ -176,6 +176,7 @@ Partial Public Class AccountEntryScreen
 
             End Select
 
+            Slider_Menu.Seleciona_UserControl(Objeto_Foco_Dialogo)
             Dialogo = New S9_Funcoes.Dialogo(Tela_Raiz, Tela_Em_Si, "Atenção", Mensagem_Erro, Nothing, Nothing, False, "", S9_Funcoes.Tamanhos_Dialogo_Modal.Medio, Nothing, Objeto_Foco, False, "", True, False)
 
         Catch ex As S9_Excecao.Excecoes.Validacao.Campo_Incorreto
