@@ -273,7 +273,7 @@ Public Class MessageEditorControl
                 ' Recipients are kept unique by Ordem_Funcionario, which is why each branch checks
                 ' before adding.
                 If Mensagem.NView_Mensagens_Funcionarios.Where(Function(func) func.Ordem_Funcionario = Func_Msg.Ordem_Funcionario).Count = 0 Then
-                    Mensagem.NView_Mensagens_Funcionarios.Add(Func_Msg)
+                    CType(Mensagem.NView_Mensagens_Funcionarios, ObservableCollection(Of View_Mensagens_Funcionarios)).Insert(Mensagem.NView_Mensagens_Funcionarios.Count - 1, Func_Msg)
                 End If
 
             ElseIf TypeOf Lista_Contatos.SelectedItem Is Ultimos_Acessos_Funcionarios Then
@@ -284,7 +284,7 @@ Public Class MessageEditorControl
                 Func_Msg.Apelido_Funcionario = Lista_Contatos.SelectedItem.Apelido
 
                 If Mensagem.NView_Mensagens_Funcionarios.Where(Function(func) func.Ordem_Funcionario = Func_Msg.Ordem_Funcionario).Count = 0 Then
-                    Mensagem.NView_Mensagens_Funcionarios.Add(Func_Msg)
+                    CType(Mensagem.NView_Mensagens_Funcionarios, ObservableCollection(Of View_Mensagens_Funcionarios)).Insert(Mensagem.NView_Mensagens_Funcionarios.Count - 1, Func_Msg)
                 End If
             Else
                 '-----------------------------------------------------------------
@@ -296,7 +296,7 @@ Public Class MessageEditorControl
                     Func_Msg.Apelido_Funcionario = Func_Grupo.Apelido
 
                     If Mensagem.NView_Mensagens_Funcionarios.Where(Function(func) func.Ordem_Funcionario = Func_Msg.Ordem_Funcionario).Count = 0 Then
-                        Mensagem.NView_Mensagens_Funcionarios.Add(Func_Msg)
+                        CType(Mensagem.NView_Mensagens_Funcionarios, ObservableCollection(Of View_Mensagens_Funcionarios)).Insert(Mensagem.NView_Mensagens_Funcionarios.Count - 1, Func_Msg)
                     End If
 
                 Next
@@ -397,7 +397,7 @@ Public Class MessageEditorControl
 
         Enviar()
 
-        If Acoplado Then
+        If Acoplado AndAlso Not Editando_Mensagem Then
             If _Tela_Mensagens.RadioButton_Layout_Vertical.IsChecked Then
                 _Tela_Mensagens.Grid_Host.ColumnDefinitions(0).Width = New GridLength(1, GridUnitType.Star)
             Else
