@@ -63,7 +63,7 @@ Public Class Classe_Funcoes_Cep
     ''' Terminou_Pesquisa.
     ''' </summary>
     Public Function Retorna_Endereco_Cep() As Logradouros_Detalhe
-        Dim db As S9DbContext = S9DbContext.Conectar(S9_Ambiente.Ambiente.Banco_Dados.Conexao_Shop9_CEP, S9_Ambiente.Ambiente.Banco_Dados.Caminho_ArqID)
+        Using db As S9DbContext = S9DbContext.Conectar(S9_Ambiente.Ambiente.Banco_Dados.Conexao_Shop9_CEP, S9_Ambiente.Ambiente.Banco_Dados.Caminho_ArqID)
 
         Dim Cadastros = db.[Set](Of Logradouros)()
 
@@ -83,6 +83,7 @@ Public Class Classe_Funcoes_Cep
         ' Returns Nothing when no row has this CEP. The query has no ordering, so with several
         ' matching rows the row returned is not fixed.
         Return Detalhe_Logradouros.FirstOrDefault
+        End Using
     End Function
 
 
@@ -167,12 +168,12 @@ Public Class Classe_Funcoes_Cep
 
     Public Sub Verifica_Base_S9_Cep()
 
-        Dim Conexao As New SqlClient.SqlConnection(S9_Ambiente.Ambiente.Banco_Dados.Conexao_Shop9)
+        Using Conexao As New SqlClient.SqlConnection(S9_Ambiente.Ambiente.Banco_Dados.Conexao_Shop9)
         Conexao.Open()
 
         ' USE only switches this connection's current database, which makes it a cheap existence
         ' check for S9_CEP.
-        Dim Command As New SqlClient.SqlCommand("USE S9_CEP", Conexao)
+        Using Command As New SqlClient.SqlCommand("USE S9_CEP", Conexao)
 
         Try
 
@@ -185,6 +186,8 @@ Public Class Classe_Funcoes_Cep
             Throw New S9_Excecao.Excecoes.Classe_Dados_JaltaRio_LINQ.Falha_Conexao("A Base do CEP não está instalada, para utilizar desta funcionalidade instale-a.", Nothing, "")
 
         End Try
+        End Using
+        End Using
 
 
         'aqui testo se a base está instalada
@@ -194,10 +197,12 @@ Public Class Classe_Funcoes_Cep
 
         ' The count fails if LOGRADOUROS cannot be queried on the CEP connection, so reaching the
         ' next line means the table is usable.
-        Dim Total_Bases As Long = Contexto.Database.SqlQuery(Of Integer)("SELECT COUNT(*) FROM LOGRADOUROS").FirstOrDefault()
-
-        Contexto.Dispose()
-        Contexto = Nothing
+        Try
+            Dim Total_Bases As Long = Contexto.Database.SqlQuery(Of Integer)("SELECT COUNT(*) FROM LOGRADOUROS").FirstOrDefault()
+        Finally
+            Contexto.Dispose()
+            Contexto = Nothing
+        End Try
 
     End Sub
 
