@@ -1,3 +1,4 @@
+Imports System.Collections
 Imports System.Globalization
 Imports System.Windows.Data
 Imports S9_Classe_Dados
@@ -6,9 +7,8 @@ Public Class Converter_Adiciona_Branco_Lista
     Implements IValueConverter
 
     Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.Convert
-        Dim mLista = DirectCast(value, IList)
-        ' This inserts into the bound list itself, so each evaluation adds another blank entry; a
-        ' read-only or fixed-size list throws.
+        Dim mLista = New ArrayList(DirectCast(value, IList))
+        ' The blank entry is inserted into a copy, so the bound list itself is never changed.
         mLista.Insert(0, New FuncionariosBase)
         Return mLista
     End Function
