@@ -53,6 +53,7 @@ Partial Public Class ErrorSendDialog
                                 False)
             ' Dismissing that dialog shuts the application down.
             AddHandler x.Dialogo_Concluido, Sub() System.Windows.Application.Current.Shutdown()
+            Exit Sub
         End If
 
         Call Tirar_Foto_Enviar(Container_Tela)
