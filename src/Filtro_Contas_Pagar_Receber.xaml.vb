@@ -59,10 +59,11 @@ Public Class ContasPagarReceberLancamentoGeral
    ''' Busca , Filial
    ''' </summary>
 	Private Sub Caixa_Clicou_Lupa(sender As Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles Caixa.Clicou_Lupa
-		If Not String.IsNullOrEmpty(Filial.Text) Then
-			' CInt throws on non-numeric text. Empty text sets key 0. The check below reads
+		Dim _Codigo_Filial As Integer
+		If Not String.IsNullOrEmpty(Filial.Text) AndAlso Integer.TryParse(Filial.Text, _Codigo_Filial) Then
+			' Empty or non-numeric text sets key 0. The check below reads
 			' Valor_Salvar, not the key just assigned.
-			Tela_Pai.Controlador.Detalhe_Filial.Valor_Chave = CInt(Filial.Text)
+			Tela_Pai.Controlador.Detalhe_Filial.Valor_Chave = _Codigo_Filial
 		Else
 			Tela_Pai.Controlador.Detalhe_Filial.Valor_Chave = 0
 		End If
@@ -511,7 +512,7 @@ Public Class ContasPagarReceberLancamentoGeral
 
 	''' <summary>
 	''' Async Sub, so no caller can await it or catch its exceptions. An exception from
-	''' Gerar_Boletos resumes on the UI context after the Await and is unhandled there. Both
+	''' Gerar_Boletos resumes on the UI context after the Await and is passed to Callback_Erro. Both
 	''' handlers are attached before Task.Run starts, so events raised during generation reach the
 	''' callbacks.
 	''' </summary>
@@ -528,7 +529,11 @@ Public Class ContasPagarReceberLancamentoGeral
 						  Callback_Sucesso(Boletos)
 					  End Sub
 
-		Await Task.Run(Sub() Boletos.Gerar_Boletos(Conta, Enumerador.Financeiro.Tela_De_Origem.Contas_Pagar_Receber))
+		Try
+			Await Task.Run(Sub() Boletos.Gerar_Boletos(Conta, Enumerador.Financeiro.Tela_De_Origem.Contas_Pagar_Receber))
+		Catch ex As Exception
+			Callback_Erro(New List(Of String) From {ex.Message})
+		End Try
 
 		' The slip's CNAB record goes in its bank account's remittance file, which the account then shows.
 		Try
