@@ -27,7 +27,7 @@ Partial Public MustInherit Class MovementScreenBase
         <EnumeradorAttribute(Codigo:="T", Nome:="a Tabela")> Tabela = 2
         <EnumeradorAttribute(Codigo:="V1", Nome:="o Vendedor 1")> Vendedor1 = 3
         <EnumeradorAttribute(Codigo:="V2", Nome:="o Vendedor 2")> Vendedor2 = 4
-        <EnumeradorAttribute(Codigo:="C", Nome:="o Comissionado")> Comissionado = 5
+        <EnumeradorAttribute(Codigo:="CM", Nome:="o Comissionado")> Comissionado = 5
     End Enum
 
 #End Region
