@@ -43,9 +43,11 @@ Imports S9_Utilitarios_Dados.Base_Dados
 Partial Public MustInherit Class MovementScreenBase
     Inherits JaltaRioTela_Acoplavel
 
+    Private _Storyboard_Tamanho As Storyboard
+
     ''' <summary>
     ''' Only one tab switch runs at a time. While _Animacao_Tamanho is set, a new call is not
-    ''' queued. It only cuts the running animation to 10 ms, and the requested tab is not opened by
+    ''' queued. It only ends the running animation at once, and the requested tab is not opened by
     ''' that call.
     ''' </summary>
     Public Sub Aumentar_Aba(Aba As Abas_Movimento, Optional Rapido As Boolean = False)
@@ -138,9 +140,10 @@ Partial Public MustInherit Class MovementScreenBase
             storyboard.Children.Add(Animacao_Opacidade)
 
             AddHandler storyboard.Completed, AddressOf Duplo_Click_Animacao_Completed
-            storyboard.Begin()
+            _Storyboard_Tamanho = storyboard
+            storyboard.Begin(Me, True)
         Else
-            _Animacao_Tamanho.Duration = TimeSpan.FromMilliseconds(10)
+            If _Storyboard_Tamanho IsNot Nothing Then _Storyboard_Tamanho.SkipToFill(Me)
         End If
     End Sub
 
@@ -450,7 +453,12 @@ Partial Public MustInherit Class MovementScreenBase
     Private Sub TextBox_Sequencia_LostFocus(sender As Object, e As RoutedEventArgs) Handles TextBox_Sequencia.LostFocus
         If String.IsNullOrEmpty(TextBox_Sequencia.Text) Then TextBox_Sequencia.Text = CStr(Me.Controlador_Movimento.Linha.Sequencia)
         If String.IsNullOrEmpty(TextBox_Sequencia.Text) = False Then
-            If CInt(TextBox_Sequencia.Text) = Me.Controlador_Movimento.Linha.Sequencia Then Exit Sub
+            Dim Sequencia_Digitada As Integer
+            If Not Integer.TryParse(TextBox_Sequencia.Text, Sequencia_Digitada) Then
+                TextBox_Sequencia.Text = CStr(Me.Controlador_Movimento.Linha.Sequencia)
+                Exit Sub
+            End If
+            If Sequencia_Digitada = Me.Controlador_Movimento.Linha.Sequencia Then Exit Sub
         End If
         Me.Editar(TextBox_Sequencia.Text, True, TextBox_Sequencia.Text, False)
     End Sub
