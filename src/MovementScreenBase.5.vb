@@ -337,6 +337,7 @@ Atualiza_Financeiro:
             Controlador_Movimento.Linha.Ordem_Tabela_Preco = Tabela_Anterior
             ' After the rollback, the displayed table is resynced from Tabela_Busca1.
             Text_Tabela_Preco.Text = Controlador_Movimento.Controlador_Itens.Tabela_Busca1.Valor_Detalhe
+        Else
             Grava_Log_V2(Acao_Log.Movimento, "Fez a troca Tabela de Precos pela tela de Troca Tabela de Precos")
         End If
     End Sub

@@ -813,6 +813,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
         Controlador_Movimento.Linha.Ordem_Tabela_Preco = Ordem_Tabela
         If Not Await Controlador_Movimento.Atualizar_Precos_Verificando_S9Pay(Controlador_Movimento.Configuracoes_Movimento.PUXA_PRECO_TABELA) Then
             Controlador_Movimento.Linha.Ordem_Tabela_Preco = Tabela_Anterior
+        Else
             Grava_Log_V2(Acao_INTERMEDIARIO.Movimento, "Fez a troca Tabela de Precos pela tela de Troca Tabela de Precos")
         End If
     End Sub
