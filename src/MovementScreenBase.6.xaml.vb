@@ -131,13 +131,13 @@ Partial Public MustInherit Class MovementScreenBase
 
     Private Shared Function IsDetalhesClienteChild(ByVal Filho As Object) As Boolean
 
-        Return Filho Is GetType(UC_Movimento_Detalhes_Cliente)
+        Return TypeOf Filho Is UC_Movimento_Detalhes_Cliente
 
     End Function
 
     Private Shared Function IsDetalhesResumoChild(ByVal Filho As Object) As Boolean
 
-        Return Filho Is GetType(UC_Movimento_Detalhes_Resumo)
+        Return TypeOf Filho Is UC_Movimento_Detalhes_Resumo
 
     End Function
 
