@@ -109,7 +109,7 @@ Partial Public MustInherit Class MovementScreenBase
             End If
 
         Else
-            Callback.Invoke
+            Await Callback.Invoke()
         End If
 
     End Function
@@ -482,7 +482,7 @@ Partial Public MustInherit Class MovementScreenBase
         End If
 
         Dim _Retorno As New Classe_Retorno
-        Me.Funcoes_Pos_Envio_NFe()
+        Await Me.Funcoes_Pos_Envio_NFe()
         Me.Controlador_Movimento.Gravar(_Retorno, True)
 
         ' Gravar reports failure through _Retorno, not by throwing, so the result must be checked
