@@ -92,9 +92,9 @@ Partial Public MustInherit Class MovementScreenBase
             Exit Sub
         End If
 
-        'Pesquisa a Movimento_Documentos_Fiscais
-        Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
         Try
+            'Pesquisa a Movimento_Documentos_Fiscais
+            Controlador_Movimento.Controlador_Documentos_Fiscais.Pesquisar(Controlador_Movimento.Linha.Ordem)
             'Verifica se existe uma NFe emitida.
             If Controlador_Movimento.Controlador_Documentos_Fiscais.Tem_Documento("55") = False OrElse Controlador_Movimento.Controlador_Documentos_Fiscais.Resumo_Documento("55").Tipo_Documento = "T" Then
                 Exibir_Dialogo("Atenção", "NFe não emitida.")
