@@ -689,9 +689,10 @@ Partial Public MustInherit Class MovementScreenBase
 
         _Tela_Movimento_Erro_Troca_Operacao = Instanciar_Tela_Movimento_Erro_Troca_Operacao(Me, Erros)
 
-        ' For the Acabado operation type, the error popup is anchored to the small-strip entry
-        ' button. Otherwise it uses the regular swap button.
-        _Tela_Movimento_Erro_Troca_Operacao.Mostrar(Me, If(Controlador_Movimento.Tipo_Operacao = Enumerador.Tipos_Operacao.Acabado, Button_Troca_Operacao_Entradas_Faixa_Pequena, Button_Troca_Operacao), Callback)
+        ' With the shortcut screen open, the error popup is anchored to the given element. For
+        ' the Acabado operation type, it is anchored to the small-strip entry button. Otherwise
+        ' it uses the regular swap button.
+        _Tela_Movimento_Erro_Troca_Operacao.Mostrar(Me, If(Tela_Atalho_Troca_Aberta AndAlso Foco IsNot Nothing, Foco, If(Controlador_Movimento.Tipo_Operacao = Enumerador.Tipos_Operacao.Acabado, Button_Troca_Operacao_Entradas_Faixa_Pequena, Button_Troca_Operacao)), Callback)
 
     End Sub
 
