@@ -34,6 +34,8 @@ Public Class ListBox_AutoScroll_Behavior
     ''' </summary>
     Public Shared ReadOnly AutoScrollProperty As DependencyProperty = DependencyProperty.RegisterAttached("AutoScroll", GetType(Boolean), GetType(ListBox_AutoScroll_Behavior), New PropertyMetadata(False, New PropertyChangedCallback(AddressOf AutoScrollPropertyChanged)))
 
+    Private Shared ReadOnly AutoScrollHandlerProperty As DependencyProperty = DependencyProperty.RegisterAttached("AutoScrollHandler", GetType(NotifyCollectionChangedEventHandler), GetType(ListBox_AutoScroll_Behavior), New PropertyMetadata(Nothing))
+
 
 
     Public Shared Function GetAutoScroll(ByVal element As DependencyObject) As Boolean
@@ -88,9 +90,15 @@ Public Class ListBox_AutoScroll_Behavior
             Return
         End If
         If (DirectCast(e.NewValue, Boolean) = True) Then
-            AddHandler CType(listBox.ItemsSource, INotifyCollectionChanged).CollectionChanged, AddressOf ListBoxCollectionChanged
+            Dim handler As NotifyCollectionChangedEventHandler = Sub(s As Object, args As NotifyCollectionChangedEventArgs) ListBoxCollectionChanged(listBox, args)
+            listBox.SetValue(AutoScrollHandlerProperty, handler)
+            AddHandler CType(listBox.ItemsSource, INotifyCollectionChanged).CollectionChanged, handler
         Else
-            RemoveHandler CType(listBox.ItemsSource, INotifyCollectionChanged).CollectionChanged, AddressOf ListBoxCollectionChanged
+            Dim handler As NotifyCollectionChangedEventHandler = CType(listBox.GetValue(AutoScrollHandlerProperty), NotifyCollectionChangedEventHandler)
+            If handler IsNot Nothing Then
+                RemoveHandler CType(listBox.ItemsSource, INotifyCollectionChanged).CollectionChanged, handler
+                listBox.ClearValue(AutoScrollHandlerProperty)
+            End If
         End If
     End Sub
 
