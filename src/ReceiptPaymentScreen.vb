@@ -43,6 +43,7 @@ Partial Public Class ReceiptPaymentScreen
             End Select
             Await Exibir_DialogoAsync("Atenção", ex.Message, focus)
         ElseIf TypeOf ex Is S9_Excecao.Excecoes.Validacao.Campo_Incorreto Then
+            Confirmar_Habilitado = True
             Dim msg_error As Object = ex.Nome_Campo
             Select Case msg_error
 
