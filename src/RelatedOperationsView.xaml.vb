@@ -29,15 +29,16 @@ Partial Public Class RelatedOperationsView
                         ' Se já existe um carregamento em andamento, aguarda o seu término
                         If _Task_Atual_Carregando_Operacoes IsNot Nothing Then
 
-                            ' Holds at most one waiting selection. If A is loading, B waits for
-                            ' it, and C picked meanwhile is dropped.
-                            If _Proxima_Classe_Carregar_Operacoes IsNot Nothing Then
-                                Exit Sub
-                            End If
-
+                            ' Holds only the latest waiting selection. If A is loading, B waits for
+                            ' it, and C picked meanwhile takes B's place.
                             _Proxima_Classe_Carregar_Operacoes = Imposto
 
                             Await _Task_Atual_Carregando_Operacoes
+
+                            ' A newer selection took this one's place while waiting
+                            If _Proxima_Classe_Carregar_Operacoes IsNot Imposto Then
+                                Exit Sub
+                            End If
 
                         End If
 
@@ -45,8 +46,10 @@ Partial Public Class RelatedOperationsView
 
                         Await _Task_Atual_Carregando_Operacoes
 
-                        ' Cleared after this load ends, so the next selection can wait again.
-                        _Proxima_Classe_Carregar_Operacoes = Nothing
+                        ' Cleared after this load ends, unless a newer selection is already waiting.
+                        If _Proxima_Classe_Carregar_Operacoes Is Imposto Then
+                            _Proxima_Classe_Carregar_Operacoes = Nothing
+                        End If
 
                     End If
 
