@@ -197,6 +197,7 @@ Public Class ControleEdicaoLocal
         ' On failure only the message is shown, and focus moves to the next control.
         If e.Exception IsNot Nothing Then
             Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", e.Exception.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Nothing, AddressOf FocusNext)
+            Modulo_Animacoes.Ocultar_Tela(Tela_Espera)
             Exit Sub
         End If
 
@@ -297,10 +298,9 @@ Public Class ControleEdicaoLocal
         Dim Recuperou_Controle As Boolean = _Controlador.Linha IsNot Nothing
         Dim DChecker_Ativo As Boolean
 
-        ' When a row is already loaded, Carregar is not awaited. When none is loaded, the load is
-        ' awaited so that Linha.Ordem below refers to the loaded row.
+        ' The load is awaited in both cases so that Linha.Ordem below refers to the loaded row.
         If Recuperou_Controle Then
-            _Controlador.Carregar(Valor_Localizar, Procura_Codigo, UserState:=_Controlador.Ultimo_Alterador_De_Codigos)
+            Recuperou_Controle = Await _Controlador.Carregar(Valor_Localizar, Procura_Codigo, UserState:=_Controlador.Ultimo_Alterador_De_Codigos)
             ' The checker is restarted at the end only if it was running before the load.
             DChecker_Ativo = _DChecker.Ativo
             _DChecker.Forcar_Carregar()
@@ -308,6 +308,12 @@ Public Class ControleEdicaoLocal
             Recuperou_Controle = Await _Controlador.Carregar(Valor_Localizar, Procura_Codigo, UserState:=_Controlador.Ultimo_Alterador_De_Codigos)
             DChecker_Ativo = _DChecker.Ativo
             _DChecker.Forcar_Carregar()
+        End If
+
+        If Not Recuperou_Controle Then
+            ShowRecordNotFound()
+            If DChecker_Ativo Then _DChecker.Start()
+            Exit Sub
         End If
 
         Busca_Lateral.Recarrega_Pesquisa(_Controlador.Linha.Ordem)
@@ -457,6 +463,7 @@ Public Class ControleEdicaoLocal
             animacoes = CType(FindResource("Mostra_Permissoes"), Storyboard)
             _Menu_Aberto = True
 
+            RemoveHandler animacoes.Completed, AddressOf OnShowPermissionsCompleted
             AddHandler animacoes.Completed, AddressOf OnShowPermissionsCompleted
             ' The Tag is False while the panel is shown and True while it is hidden.
             Botao_Seguranca.Tag = False
@@ -465,6 +472,7 @@ Public Class ControleEdicaoLocal
             animacoes = CType(FindResource("Esconde_Permissoes"), Storyboard)
             _Menu_Aberto = False
 
+            RemoveHandler animacoes.Completed, AddressOf OnHidePermissionsCompleted
             AddHandler animacoes.Completed, AddressOf OnHidePermissionsCompleted
             Botao_Seguranca.Tag = True
         End If
