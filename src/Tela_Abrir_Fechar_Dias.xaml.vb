@@ -215,7 +215,7 @@ Public Class Tela_Abrir_Fechar_Dias : Inherits JaltaRioControls.JaltaRioTela_Aco
         Me.B_Fechar_Dia.Focus()
 
         Dim Mensagem_Erro As String = ""
-        Dim Controle_Erro As System.Windows.Controls.Control = Me.B_Abrir_Dia
+        Dim Controle_Erro As System.Windows.Controls.Control = Me.B_Fechar_Dia
 
         If Not Ambiente.Seguranca.Habilita_Corporate_Plus Then
             Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", Ambiente.Sistema.Mensagem_Padrao_Para_Corporate_Plus,,, True,,,, Me.B_Abrir_Dia)
