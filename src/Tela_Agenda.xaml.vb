@@ -145,12 +145,22 @@ Public Class Tela_Agenda
             _Menu_Aberto = True
             ' Focus moves only after the 0.25 s animation completes. Tag records the button state
             ' for the next click.
-            AddHandler Animacao_Escolhida.Completed, Sub() UC_Permissoes.B_Adicionar_Usuario.Focus()
+            Dim Ao_Mostrar As EventHandler = Nothing
+            Ao_Mostrar = Sub(s As Object, a As EventArgs)
+                             RemoveHandler Animacao_Escolhida.Completed, Ao_Mostrar
+                             UC_Permissoes.B_Adicionar_Usuario.Focus()
+                         End Sub
+            AddHandler Animacao_Escolhida.Completed, Ao_Mostrar
             Botao_Seguranca.Tag = False
         Else
             Animacao_Escolhida = Me.FindResource("Esconde_Permissoes")
             _Menu_Aberto = False
-            AddHandler Animacao_Escolhida.Completed, Sub() Area_Busca.Focus()
+            Dim Ao_Esconder As EventHandler = Nothing
+            Ao_Esconder = Sub(s As Object, a As EventArgs)
+                              RemoveHandler Animacao_Escolhida.Completed, Ao_Esconder
+                              Area_Busca.Focus()
+                          End Sub
+            AddHandler Animacao_Escolhida.Completed, Ao_Esconder
             Botao_Seguranca.Tag = True
         End If
         Animacao_Escolhida.Begin()

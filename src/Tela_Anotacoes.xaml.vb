@@ -548,13 +548,16 @@ Partial Public Class Tela_Anotacoes
 
             UC_Permissoes.IsEnabled = True
 
-            AddHandler Animacao.Completed, Sub()
-                                               'Burra essa maneira de setar o foco on a primeira linha, mas já estou realmente puto com essas animações todas
-                                               Call New Action(Sub()
-                                                                   UC_Permissoes.B_Adicionar_Usuario.Focus()
-                                                               End Sub).Invoke()
+            Dim Ao_Mostrar As EventHandler = Nothing
+            Ao_Mostrar = Sub(s As Object, a As EventArgs)
+                             RemoveHandler Animacao.Completed, Ao_Mostrar
+                             'Burra essa maneira de setar o foco on a primeira linha, mas já estou realmente puto com essas animações todas
+                             Call New Action(Sub()
+                                                 UC_Permissoes.B_Adicionar_Usuario.Focus()
+                                             End Sub).Invoke()
 
-                                           End Sub
+                         End Sub
+            AddHandler Animacao.Completed, Ao_Mostrar
             _Menu_Aberto = True
             ' Tag tracks the button state: False while the panel is shown, True while hidden. This
             ' matches the XAML start of Tag="True" with Opacity 0.
@@ -567,13 +570,16 @@ Partial Public Class Tela_Anotacoes
             UC_Permissoes.IsEnabled = False
             _Menu_Aberto = False
 
-            AddHandler Animacao.Completed, Sub()
-                                               'Burra essa maneira de setar o foco on a primeira linha, mas já estou realmente puto com essas animações todas
-                                               Call New Action(Sub()
-                                                                   Titulo.Focus()
-                                                               End Sub).Invoke()
+            Dim Ao_Esconder As EventHandler = Nothing
+            Ao_Esconder = Sub(s As Object, a As EventArgs)
+                              RemoveHandler Animacao.Completed, Ao_Esconder
+                              'Burra essa maneira de setar o foco on a primeira linha, mas já estou realmente puto com essas animações todas
+                              Call New Action(Sub()
+                                                  Titulo.Focus()
+                                              End Sub).Invoke()
 
-                                           End Sub
+                          End Sub
+            AddHandler Animacao.Completed, Ao_Esconder
             Botao_Seguranca.Tag = True
 
         End If

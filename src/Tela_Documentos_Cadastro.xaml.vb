@@ -1071,9 +1071,12 @@ Public Class DocumentRegistrationScreen
 
             TXTextControl_Overlay.HideForm()
 
-            AddHandler MyStoryBoard.Completed, Sub()
-                                                   Me.UC_Permissoes.B_Adicionar_Usuario.Focus()
-                                               End Sub
+            Dim Ao_Mostrar As EventHandler = Nothing
+            Ao_Mostrar = Sub(s As Object, a As EventArgs)
+                             RemoveHandler MyStoryBoard.Completed, Ao_Mostrar
+                             Me.UC_Permissoes.B_Adicionar_Usuario.Focus()
+                         End Sub
+            AddHandler MyStoryBoard.Completed, Ao_Mostrar
 
             Botao_Seguranca.Tag = False
 
@@ -1084,9 +1087,12 @@ Public Class DocumentRegistrationScreen
 
             TXTextControl_Overlay.ShowForm()
 
-            AddHandler MyStoryBoard.Completed, Sub()
-                                                   Me.Texto_Titulo.Focus()
-                                               End Sub
+            Dim Ao_Esconder As EventHandler = Nothing
+            Ao_Esconder = Sub(s As Object, a As EventArgs)
+                              RemoveHandler MyStoryBoard.Completed, Ao_Esconder
+                              Me.Texto_Titulo.Focus()
+                          End Sub
+            AddHandler MyStoryBoard.Completed, Ao_Esconder
 
             Botao_Seguranca.Tag = True
 
