@@ -23,10 +23,12 @@ Partial Public Class Tela_Agrupamento_Sequencias
         DataContext = Me
 
         ' Adds four sample rows, since 0 To 3 is inclusive. Loaded can fire again when the screen
-        ' is re-attached, and each time adds four more.
-        For Contador_Demo As Integer = 0 To 3 Step 1
-            Lista.Add(New ProductItem)
-        Next
+        ' is re-attached, so the rows are only added while the list is still empty.
+        If Lista.Count = 0 Then
+            For Contador_Demo As Integer = 0 To 3 Step 1
+                Lista.Add(New ProductItem)
+            Next
+        End If
     End Sub
 
     Private Sub B_Desconto_Click(sender As Object, e As RoutedEventArgs) Handles B_Desconto.Click
