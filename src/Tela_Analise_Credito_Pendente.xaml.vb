@@ -101,7 +101,7 @@ Public Class Tela_Analise_Credito_Pendente
                                                        ' The list is refreshed right away, without waiting
                                                        ' for the animations.
                                                        Me.Controlador.Pesquisar()
-                                                       ' This is the only place the guard is cleared. Until
+                                                       ' The guard is cleared here or when opening fails. Until
                                                        ' the customer screen closes, double-clicks open
                                                        ' nothing.
                                                        Chamou_Cliente = False
@@ -113,6 +113,7 @@ Public Class Tela_Analise_Credito_Pendente
             Inicia_Animacao(CustomerScreen, Sub()
                                             End Sub)
         Catch ex As Exception
+            Chamou_Cliente = False
             Dialogo.Exibir(Tela_Em_Si, Tela_Raiz, "Atenção", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, Nothing, Nothing, "", TextAlignment.Center, False, True, False)
         End Try
     End Sub
