@@ -248,6 +248,8 @@ Partial Public Class Tela_Anotacoes
         Else
             If Controlador.Pesquisa_Titulo_Repetido(Titulo.Text) Then
                 Titulo.Mensagem_Atencao = "Já existe uma anotação com este título."
+            Else
+                Titulo.Mensagem_Atencao = ""
             End If
         End If
 
@@ -341,6 +343,10 @@ Partial Public Class Tela_Anotacoes
         ' A freshly loaded note counts as unchanged. From here B_Gravar is re-enabled only by
         ' DirtyChanged.
         B_Gravar.IsEnabled = False
+
+        'Reinicia o monitoramento de alterações
+        _DChecker.Start()
+        _DChecker.Pausado = False
 
     End Sub
 
