@@ -76,8 +76,9 @@ Public Class Tela_Apagar_Tabela_Preco
                     Throw New Campo_Obrigatorio_Branco("Tabela de Preço")
                 End If
 
-                Controlador.Apagar_Tabela_Preco()
+                RemoveHandler Controlador.Exclusao_Terminou, AddressOf Exclusao_Terminou
                 AddHandler Controlador.Exclusao_Terminou, AddressOf Exclusao_Terminou
+                Controlador.Apagar_Tabela_Preco()
 
                 ' Success leaves without the error dialog; the indicator stays until
                 ' Exclusao_Terminou.
@@ -96,6 +97,7 @@ Public Class Tela_Apagar_Tabela_Preco
 
             End Try
 
+            Ocultar_Tela(_Espera_Circular_Apagar_Tabelas)
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", mens_erro, , , , , , , Controle_Erro)
 
         End Sub
