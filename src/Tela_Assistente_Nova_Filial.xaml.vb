@@ -214,10 +214,11 @@ Public Class Tela_Assistente_Nova_Filial
 
         ' Lookup runs only for a non-empty, numeric, non-zero code. Empty or zero leaves the form
         ' as it is.
-        If Codigo_Filial.Text <> "" AndAlso IsNumeric(Codigo_Filial.Text) AndAlso CInt(Codigo_Filial.Text) <> 0 Then
+        Dim Codigo As Integer
+        If Codigo_Filial.Text <> "" AndAlso Integer.TryParse(Codigo_Filial.Text, Codigo) AndAlso Codigo <> 0 Then
             ' Paused so that values loaded by Acha1 don't count as user edits.
             _DChecker.Pausado = True
-            Controlador.Acha1(CInt(Codigo_Filial.Text))
+            Controlador.Acha1(Codigo)
             _DChecker.Pausado = False
 
             Nome_Filial.Focus()
