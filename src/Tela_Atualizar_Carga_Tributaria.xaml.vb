@@ -76,8 +76,8 @@ Public Class Tela_Atualizar_Carga_Tributaria
                 If H.ShowDialog = Global.System.Windows.Forms.DialogResult.OK Then
                     If String.IsNullOrEmpty(H.FileName) = False Then
                         Nome_Imagem = H.FileName
+                        Dim OpenXml_Document As DocumentFormat.OpenXml.Packaging.SpreadsheetDocument = Nothing
                         Try
-                            Dim OpenXml_Document As DocumentFormat.OpenXml.Packaging.SpreadsheetDocument
                             OpenXml_Document = JaltaRio_Funcoes.OpenXml_Document_Helper.Criar_SpreadSheet(Nome_Imagem)
                             ' Only the NCM list is written, into a sheet named "Produtos sem
                             ' NCM", whichever grid is showing.
@@ -90,6 +90,7 @@ Public Class Tela_Atualizar_Carga_Tributaria
                         Catch ex As Exception
                             ' Any error while creating or writing the file is shown as a
                             ' message, and focus returns to the options menu.
+                            If OpenXml_Document IsNot Nothing Then OpenXml_Document.Dispose()
                             S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, , , False, "", 1, Nothing, Menu_Opcoes_Clientes)
                         End Try
                     End If
