@@ -848,6 +848,7 @@ Public Class Tela_Busca_Simples(Of Tipo_Contexto As S9DbContext, Entidade As {Ne
                 Filtro = Filtro.Provider.CreateQuery(Chamada_Where)
 
                 Dim Entidade_Ordem As Entidade_Pesquisa = DirectCast(Filtro, IQueryable(Of Entidade_Pesquisa)).FirstOrDefault()
+                Conexao.Dispose()
 
                 ' With no matching row the screen stays open and no event is raised.
                 If Not Entidade_Ordem Is Nothing Then
@@ -882,6 +883,7 @@ Public Class Tela_Busca_Simples(Of Tipo_Contexto As S9DbContext, Entidade As {Ne
             End If
 
             'Abre a tela de edicao do item clicado.
+            Abrindo_Selecao = True
             Tela_Edicao.IsEnabled = True
 
             Call Modulo_Animacoes.Exibir_Tela(_Espera_Circular_Abrir_Tela_Edicao,
@@ -1012,7 +1014,7 @@ Public Class Tela_Busca_Simples(Of Tipo_Contexto As S9DbContext, Entidade As {Ne
                            Dispatcher.BeginInvoke(Sub()
                                                       'Exibe a lista de recentes somente caso a lista possua itens.
                                                       If Not _Controlador_Recentes Is Nothing Then
-                                                          If Buscar.Text = _Texto_Nao_Localizado And _Controlador_Recentes.Lista.Count > 0 And _Controlador_Recentes Is Nothing Then
+                                                          If Buscar.Text = _Texto_Nao_Localizado And _Controlador_Recentes.Lista.Count > 0 Then
                                                               Call Exibir_Tela(ListBox_Recentes, ListBox_Busca)
 
                                                           ElseIf Buscar.Text = _Texto_Nao_Localizado And _Controlador_Recentes.Lista.Count <= 0 Then
