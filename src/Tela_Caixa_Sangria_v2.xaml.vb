@@ -87,6 +87,9 @@ Partial Public Class Tela_Caixa_Sangria_v2
                         '// Traz caixa padrão
                         If .Ordem_Caixa > 0 Then
                             Ordem_Caixa_Padrao = .Ordem_Caixa
+                            If _Ordem_Caixa = 0 Then
+                                Tela_Escolher_Caixa.Detalhe_Caixa.Valor_Salvar = Ordem_Caixa_Padrao
+                            End If
                         End If
 
                         '// Verifica se é para habilitar o botão de alterar caixa
