@@ -169,7 +169,7 @@ Public Class Tela_Caixas
                 Log.Log.Escrever(Log.Enum.Modulo.Produto, Log.Enum.Telas.CADASTRO_Caixas, Log.Enum.Acao_INTERMEDIARIO.Inclusao, Mensagem_Log)
             Else
                 Mensagem_Log = "Alterou o registro " & Controlador.Linha.Codigo
-                Log.Log.Escrever(Log.Enum.Modulo.Produto, Log.Enum.Telas.CADASTRO_Caixas, Log.Enum.Acao_INTERMEDIARIO.Inclusao, Mensagem_Log)
+                Log.Log.Escrever(Log.Enum.Modulo.Produto, Log.Enum.Telas.CADASTRO_Caixas, Log.Enum.Acao_INTERMEDIARIO.Alteracao, Mensagem_Log)
             End If
 
             If Usar_Log_Detalhado Then
