@@ -131,6 +131,8 @@ Partial Public Class Tela_Calculo_Preco_Venda_Simplificado
 
         If Not Consultar_Seguranca(Ambiente.Usuario_Atual.Instancia.Ordem, "Calcula_Preco_Venda_Simplificado", Tipo_Funcao.Alteracao, B_Remarcar) Then Exit Sub
 
+        If _Espera_Circular IsNot Nothing Then Exit Sub
+
         ' A new wait screen is made on each run. Async_Remarcar_Click hides whatever the field
         ' holds when it finishes, then clears it.
         _Espera_Circular = New Espera_Circular
@@ -151,13 +153,17 @@ Partial Public Class Tela_Calculo_Preco_Venda_Simplificado
 
         ' The calculation runs on the thread pool so the UI thread stays free to draw the wait
         ' screen.
-        Await Task.Run(Sub()
+        Try
+            Await Task.Run(Sub()
 
-                           Call Controlador.Calcula_Preco_Venda()
+                               Call Controlador.Calcula_Preco_Venda()
 
-                       End Sub)
+                           End Sub)
+        Catch ex As Exception
+            Call MessageBox.Show(ex.Message, Janela_Responsavel.Title, MessageBoxButton.OK, MessageBoxImage.Error)
+        End Try
 
-        ' Hiding and clearing the wait screen runs only after the calculation has returned.
+        ' Hiding and clearing the wait screen runs only after the calculation has returned or failed.
         Me.Dispatcher.BeginInvoke(Sub()
                                       Call S9_Funcoes.Modulo_Animacoes.Esconder_Tela(_Espera_Circular, Tela_Raiz, Tela_Em_Si)
                                       _Espera_Circular = Nothing
