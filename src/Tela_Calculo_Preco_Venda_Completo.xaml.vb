@@ -186,9 +186,16 @@ Partial Public Class Tela_Calculo_Preco_Venda_Completo
         End Select
     End Sub
 
+    Private _Timer_Balao As Timers.Timer
+
     Private Sub Mostra_Balao_Desacoplar(Optional Desacoplando As Boolean = False)
 
         Dim Ts As Timers.Timer = Nothing
+
+        If Me._Timer_Balao IsNot Nothing Then
+            Me._Timer_Balao.Dispose()
+            Me._Timer_Balao = Nothing
+        End If
 
         ' The balloon only shows on the table tab (index 1), while the screen is not hosted in
         ' a JaltaRioJanela_Host and is not in the middle of undocking.
@@ -206,6 +213,8 @@ Partial Public Class Tela_Calculo_Preco_Venda_Completo
                                    End Sub
             ' The balloon is hidden 5000 ms (5 s) after it appears.
             Ts.Interval = 5000
+            Ts.AutoReset = False
+            Me._Timer_Balao = Ts
             Ts.Start()
         Else
             Visibilidade.SetVisibilidade_Atual(Me.Balao_Desacoplar, Visibility.Collapsed)
