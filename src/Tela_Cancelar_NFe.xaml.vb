@@ -128,12 +128,13 @@ Public Class Tela_Cancelar_NFe
                                ' invoice this call started with.
                                Dim Chave As String = Controlador.Linha.Chave_NFe
                                Controlador.Cancelar_NFe()
-                               Grava_Log("NFe Chave '" & Chave & "' Cancelada", S9_Utilitarios_Dados.Funcoes_Util_Dados.Tipo_Log.Saida_Item)
 
-                               ' Set only when Cancelar_NFe and the log both return without
-                               ' throwing. It is reported to the caller when the screen is closed
-                               ' with Voltar.
+                               ' Set as soon as Cancelar_NFe returns without throwing, even if
+                               ' the log fails. It is reported to the caller when the screen is
+                               ' closed with Voltar.
                                _Cancelou_Nfe = True
+
+                               Grava_Log("NFe Chave '" & Chave & "' Cancelada", S9_Utilitarios_Dados.Funcoes_Util_Dados.Tipo_Log.Saida_Item)
 
                            Catch ex As Exception
                                ' The exception is caught on the worker thread, so the dialog and
@@ -183,20 +184,26 @@ Public Class Tela_Cancelar_NFe
         ElseIf _Menu_Aberto = False Then
             Animacao_Menu_Pai = CType(Me.FindResource("Mostra_Permissoes"), Storyboard)
             _Menu_Aberto = True
-            AddHandler Animacao_Menu_Pai.Completed, Sub()
-                                                        Call New UiCallback(Sub()
-                                                                                UC_Cancelar.Extemporaneo.Focus()
-                                                                            End Sub).Invoke()
-                                                    End Sub
+            Dim Ao_Completar_Mostrar As EventHandler = Nothing
+            Ao_Completar_Mostrar = Sub(s, ev)
+                                       RemoveHandler Animacao_Menu_Pai.Completed, Ao_Completar_Mostrar
+                                       Call New UiCallback(Sub()
+                                                               UC_Cancelar.Extemporaneo.Focus()
+                                                           End Sub).Invoke()
+                                   End Sub
+            AddHandler Animacao_Menu_Pai.Completed, Ao_Completar_Mostrar
             ' Tag is False while the panel is open and True while it is closed, matching the XAML
             ' default of True.
             Botao_Info.Tag = False
         Else
             Animacao_Menu_Pai = CType(Me.FindResource("Esconde_Permissoes"), Storyboard)
             _Menu_Aberto = False
-            AddHandler Animacao_Menu_Pai.Completed, Sub()
-                                                        Call New UiCallback(Sub() B_Voltar.Focus()).Invoke()
-                                                    End Sub
+            Dim Ao_Completar_Esconder As EventHandler = Nothing
+            Ao_Completar_Esconder = Sub(s, ev)
+                                        RemoveHandler Animacao_Menu_Pai.Completed, Ao_Completar_Esconder
+                                        Call New UiCallback(Sub() B_Voltar.Focus()).Invoke()
+                                    End Sub
+            AddHandler Animacao_Menu_Pai.Completed, Ao_Completar_Esconder
             Botao_Info.Tag = True
         End If
 
