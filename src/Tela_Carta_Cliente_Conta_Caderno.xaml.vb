@@ -104,9 +104,9 @@ Public Class Tela_Carta_Cliente_Conta_Caderno : Inherits JaltaRioTela_Acoplavel
             If Not _DialogoSave.ShowDialog = Forms.DialogResult.Cancel Then
                 If Not _DialogoSave.FileName = "" Then
                     Caminho_Arquivo = _DialogoSave.FileName
-                    ' Contains is case-sensitive and matches anywhere in the path, so "carta.ccc"
-                    ' becomes "carta.ccc.CCC".
-                    If Not Caminho_Arquivo.Contains(".CCC") Then Caminho_Arquivo &= ".CCC"
+                    ' The check ignores case and matches anywhere in the path, so "carta.ccc"
+                    ' is kept as it is.
+                    If Caminho_Arquivo.IndexOf(".CCC", StringComparison.OrdinalIgnoreCase) < 0 Then Caminho_Arquivo &= ".CCC"
 
                     ' StreamWriter overwrites an existing file.
                     Dim Arquivo As New StreamWriter(Caminho_Arquivo)
@@ -140,10 +140,9 @@ Public Class Tela_Carta_Cliente_Conta_Caderno : Inherits JaltaRioTela_Acoplavel
 
                 Dim Arquivo As New StreamReader(_Arquivo)
                 Dim Conteudo_Arquivo As String = ""
-                ' ReadLine drops line endings, so lines are joined with no separator: "ab", "cd"
-                ' becomes "abcd".
+                ' ReadToEnd keeps the line endings, so the text is loaded exactly as it was saved.
                 While Not Arquivo.EndOfStream
-                    Conteudo_Arquivo &= Arquivo.ReadLine
+                    Conteudo_Arquivo &= Arquivo.ReadToEnd
                 End While
                 Arquivo.Close()
 

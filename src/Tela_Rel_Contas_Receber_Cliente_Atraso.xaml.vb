@@ -424,10 +424,10 @@ Public Class ReceivableOverdueReportScreen
 
                 Caminho_Arquivo = O_Arq_Save.FileName
 
-                ' This is a case-sensitive substring test anywhere in the path. For example,
-                ' "carta" becomes "carta.CCC", and a path already containing ".CCC" is left
-                ' unchanged.
-                If Me.Caminho_Arquivo.Contains(".CCC") = False Then
+                ' This is a substring test, ignoring case, anywhere in the path. For example,
+                ' "carta" becomes "carta.CCC", and a path already containing ".CCC" or ".ccc" is
+                ' left unchanged.
+                If Me.Caminho_Arquivo.IndexOf(".CCC", StringComparison.OrdinalIgnoreCase) < 0 Then
 
                     Caminho_Arquivo += ".CCC"
 
@@ -467,8 +467,8 @@ Public Class ReceivableOverdueReportScreen
 
                 Do Until Str_Reader.EndOfStream
 
-                    ' ReadLine drops line breaks, so "a" + CRLF + "b" loads as "ab".
-                    Texto += Str_Reader.ReadLine
+                    ' ReadToEnd keeps the line breaks, so the text loads as it was saved.
+                    Texto += Str_Reader.ReadToEnd
                 Loop
 
                 Str_Reader.Close()
