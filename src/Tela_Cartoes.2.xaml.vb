@@ -51,7 +51,7 @@ Partial Public Class Tela_Cartoes
         If _Tela_Pai IsNot Nothing Then
 
             'Seleciona o benef no grid 
-            Grid_Listagem.SelectedItem = _Tela_Pai.Controlador.Controlador_Cartoes.Linq_Cartao_Credito.Select(_Tela_Pai.Controlador.Controlador_Cartoes.Tipos_Pagamentos)
+            Grid_Listagem.SelectedItem = _Tela_Pai.Controlador.Controlador_Cartoes.Linq_Cartao_Credito
 
             'pega o objeto linq associado a fatura para trazer somente os itens daquela fatura
             _Cartoes = Grid_Listagem.SelectedItem
