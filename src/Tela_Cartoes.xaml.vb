@@ -571,6 +571,9 @@ Public Class Tela_Cartoes
 
         ' Acha1 runs on a worker thread, and anything that touches the UI is sent back through the
         ' Dispatcher. Because this is an Async Sub, callers continue before the record has loaded.
+        _Editando = True
+        Busca_Lateral.IsEnabled = False
+
         Await Task.Run(Sub()
                            If Not Tela_Busca.Controlador.Acha1(Valor_Localizar, Volta_Primeira_Aba, Usar_Ordem) Then
                                Dispatcher.BeginInvoke(Sub()
@@ -594,6 +597,12 @@ Public Class Tela_Cartoes
         _Editando = False
 
         Setar_Foco(Procura_Codigo, False)
+
+        Me._DChecker.Pausado = False
+
+        ' The baseline is reset only for a plain lookup. With a preset code, the code change
+        ' remains pending so it can be saved.
+        If Procura_Codigo = 0 Then Me._DChecker.Start()
 
     End Sub
 
