@@ -140,6 +140,7 @@ Public Class Tela_Cidades
                                       "", _
                                       True, _
                                       False)
+            Exit Sub
         Catch ex As Exception
             msg = ex.Message
         End Try
@@ -293,6 +294,7 @@ Public Class Tela_Cidades
     ''' Also covers clicking the row that is already selected, which raises no SelectionChanged.
     ''' </summary>
     Private Sub Lista_Cadastrados_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles Lista_Cadastrados.MouseUp
+        If Lista_Cadastrados.SelectedIndex < 0 OrElse Not Sair_Sem_Gravar() Then Exit Sub
         Selecionar_Item_da_Lista()
     End Sub
 
@@ -341,6 +343,7 @@ Public Class Tela_Cidades
     Private Sub Pesquisar_Lista()
         ' A new spinner is created for each search. The completion handler removes whichever one
         ' this field holds at that time.
+        If _Espera_Pesquisa IsNot Nothing Then S9_Funcoes.Modulo_Animacoes.Remover_Tela(_Espera_Pesquisa)
         _Espera_Pesquisa = New S9_Funcoes.Espera_Circular()
         S9_Funcoes.Modulo_Animacoes.Exibir_Tela(Me._Espera_Pesquisa, Me.Grid_Expander_Cadastros, Nothing,
                                                 True, 300, 0, True,
@@ -355,7 +358,9 @@ Public Class Tela_Cidades
         e.Handled = True
         ' Removal is queued on this screen's dispatcher, which owns the spinner element.
         Dispatcher.BeginInvoke(Sub()
+                                   If Me._Espera_Pesquisa Is Nothing Then Exit Sub
                                    S9_Funcoes.Modulo_Animacoes.Remover_Tela(Me._Espera_Pesquisa)
+                                   Me._Espera_Pesquisa = Nothing
                                End Sub)
     End Sub
 
