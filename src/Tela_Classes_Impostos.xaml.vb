@@ -294,7 +294,6 @@ Public Class Tela_Classes_Impostos
             ' only after the user closes the warning, in either mode. Without it, Gravou is raised
             ' at once and only in standalone mode.
             If Nome.Mensagem_Atencao <> String.Empty Then
-                Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", Nome.Mensagem_Atencao, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Nome, Nothing, "", TextAlignment.Center, False, True, False)
                 Dialogo = New Dialogo(Tela_Raiz, Tela_Em_Si, "Atenção", Nome.Mensagem_Atencao, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Nome, False, "", True, False)
                 AddHandler Dialogo.Dialogo_Concluido, Sub(s, args)
                                                           RaiseEvent Gravou(Controlador.Linha)
