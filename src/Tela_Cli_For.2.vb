@@ -192,7 +192,7 @@ Partial Public Class Tela_Cli_For
                 Log.Escrever(S9_Classe_Dados.Util.Log.Enum.Modulo.Cadastros, S9_Classe_Dados.Util.Log.Enum.Telas.Clientes, S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Inclusao, valor_log)
             Else
                 valor_log = "Alterou o registro " & Controlador_Cli_For.Linha.Codigo
-                Log.Escrever(S9_Classe_Dados.Util.Log.Enum.Modulo.Cadastros, S9_Classe_Dados.Util.Log.Enum.Telas.Clientes, S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Inclusao, valor_log)
+                Log.Escrever(S9_Classe_Dados.Util.Log.Enum.Modulo.Cadastros, S9_Classe_Dados.Util.Log.Enum.Telas.Clientes, S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Alteracao, valor_log)
             End If
 
             Dim str_Log As String
