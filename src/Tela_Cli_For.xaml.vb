@@ -539,7 +539,13 @@ Partial Public Class Tela_Cli_For
         Me.Cursor = Cursors.Wait
 
         'Não continuar se estiver rodando assincrono
-        If Me.Verifica_Qualquer_Async = True Then Exit Sub
+        If Me.Verifica_Qualquer_Async = True Then
+
+            Me.Cursor = Cursors.Arrow
+
+            Exit Sub
+
+        End If
 
         ' ==== Verifica se a pessoa salvou o cadastro:
         ' Responder à pergunta do Lostfocus
