@@ -23,7 +23,7 @@ Public Class CustomerSupplierSearchFilterView
     Private Sub B_Gravar_Click() Handles B_Gravar.Click
 
         Try
-            _Controlador.Controlador_Filtro.Gravar_Lista()
+            If _Controlador IsNot Nothing Then _Controlador.Controlador_Filtro.Gravar_Lista()
         Catch ex As Exception
             Dim _msg As String = "Houve o erro abaixo ao tentar gravar os filtros da tela de busca." & vbNewLine & vbNewLine & ex.Message
             Dialogo.Exibir(_Container_Raiz, _Container_Desabilitar, "Erro", _msg, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Media, Nothing, B_Gravar, Nothing, "", TextAlignment.Center, False, True, False)
