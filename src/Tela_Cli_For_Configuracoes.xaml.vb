@@ -94,9 +94,13 @@ Public Class Cli_For_Configuracoes
 
         Dim Objeto_Foco As Object = Nothing
 
+        Dim Gravou As Boolean = False
+
         Try
 
             _Configuracao.Gravar()
+
+            Gravou = True
 
             ' Restarting after a successful save makes the saved values the new clean baseline,
             ' which disables the save button again.
@@ -200,8 +204,10 @@ Public Class Cli_For_Configuracoes
 
         End Try
 
-        ' This runs whether the save succeeded or not, and logging errors are ignored so they
+        ' This runs only when the save succeeded, and logging errors are ignored so they
         ' never show as a save error.
+        If Not Gravou Then Exit Sub
+
         Try
             _Tela_Pai.Grava_Log("Gravou configurações - " & _Tela_Pai.Tela_Pai.Titulo,
                                           Funcoes_Util_Dados.Tipo_Log.Sucesso)
