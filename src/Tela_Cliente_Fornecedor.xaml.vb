@@ -165,7 +165,7 @@ Partial Public Class Tela_Cli_For
 
         'O foco talvez precise ir para o proximo elemento visivel...
 
-        Elemento.SetBinding(VisibilityProperty, DirectCast(Nothing, System.Windows.Data.BindingBase))
+        System.Windows.Data.BindingOperations.ClearBinding(Elemento, VisibilityProperty)
         Elemento.Visibility = Visibility.Hidden
     End Sub
 
@@ -175,7 +175,7 @@ Partial Public Class Tela_Cli_For
 
         ' The binding is cleared first so a Visibility binding cannot later set the element
         ' visible again.
-        Elemento.SetBinding(VisibilityProperty, DirectCast(Nothing, System.Windows.Data.BindingBase))
+        System.Windows.Data.BindingOperations.ClearBinding(Elemento, VisibilityProperty)
         Elemento.Visibility = Visibility.Collapsed
 
     End Sub
