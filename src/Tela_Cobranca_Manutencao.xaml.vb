@@ -18,6 +18,7 @@ Partial Public Class Tela_Cobranca_Manutencao
     Private Async Sub Selecionar_Contas()
         If _Alterando_Selecao Then Exit Sub
         _Alterando_Selecao = True
+        Try
         If DataGrid_Cobranca_Cliente.SelectedItems.Count > 0 Then
             ' Copied into a List so that removing items from SelectedItems inside the loop
             ' does not change the collection being iterated.
@@ -48,7 +49,9 @@ Partial Public Class Tela_Cobranca_Manutencao
             Await Controlador.Gera_Resumo_Contas_Selecionadas(Contas)
         End If
         DataGrid_Cobranca_Cliente.UpdateLayout()
-        _Alterando_Selecao = False
+        Finally
+            _Alterando_Selecao = False
+        End Try
     End Sub
 
     Private Async Sub Pegar_Cobranca()
