@@ -66,7 +66,7 @@ Public Class Tela_Configuracao_Balanca
     Private Sub B_Testar_Click(sender As Object, e As RoutedEventArgs) Handles B_Testar.Click
         Dim Peso As Decimal
         ' Retries only when the inner exception is an ArithmeticException. Any other error is
-        ' shown once and stops the loop. After ten such failures the loop ends with no message.
+        ' shown once and stops the loop. After ten such failures the last error is shown.
         Const Valor As Integer = 10
         For NumTentativas As Integer = 1 To Valor
             Try
@@ -75,7 +75,7 @@ Public Class Tela_Configuracao_Balanca
                 Exit For
 
             Catch ex As Exception
-                If NumTentativas <= Valor AndAlso ex.InnerException IsNot Nothing AndAlso TypeOf ex.InnerException Is ArithmeticException Then
+                If NumTentativas < Valor AndAlso ex.InnerException IsNot Nothing AndAlso TypeOf ex.InnerException Is ArithmeticException Then
                     Continue For
                 Else
                     Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", ex.Message, , , , , , , Me.B_Testar)
