@@ -8,7 +8,8 @@ Public Class Tela_Configuracao_TEF : Inherits JaltaRioControls.JaltaRioTela_Acop
 
     Private Sub B_Seleciona_Caminho_TEF_Click(sender As Object, e As RoutedEventArgs) Handles B_Seleciona_Caminho_TEF.Click
         _DirtyChecker.PreviewEventos()
-        With New Windows.Forms.FolderBrowserDialog
+        Using dialogo As New Windows.Forms.FolderBrowserDialog
+        With dialogo
             .SelectedPath = Controlador.CAMINHO_GERENCIADOR_PADRAO
 
             ' Cancelling the dialog or getting an empty path keeps the current folder.
@@ -20,6 +21,7 @@ Public Class Tela_Configuracao_TEF : Inherits JaltaRioControls.JaltaRioTela_Acop
                 End If
             End If
         End With
+        End Using
     End Sub
 
     Private Async Sub Tela_Configuracao_TEF_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
