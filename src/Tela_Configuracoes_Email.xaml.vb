@@ -185,18 +185,19 @@ Partial Public Class Tela_Configuracoes_Email
             ' compare.
             If Log_Detalhado_ligado Then Registro_Log_Detalhado.Registrar_Valores_Antigos(Controlador.Linha, Controlador.Contexto_Linha.ChangeTracker)
 
-            ' The log entry is written before Gravar_Linha, so a new record is logged with Ordem 0
-            ' (for example "0 - Name"), and the entry stays recorded even if the save below
-            ' throws.
+            ' The log entry is written only after Gravar_Linha succeeds, so a new record is logged
+            ' with the Ordem it received.
+            Dim Registro_Novo As Boolean = Controlador.Linha.Ordem = 0
+
+            ' This can throw Campo_Obrigatorio_Branco, whose Nome_Campo is matched below.
+            Controlador.Gravar_Linha()
+
             Dim Identificador_Local As String = Controlador.Linha.Ordem & " - " & Controlador.Linha.Nome
-            If Controlador.Linha.Ordem = 0 Then
+            If Registro_Novo Then
                 Grava_Log("Gravou novo registro: " & Identificador_Local, Tipo_Log.Gravar)
             Else
                 Grava_Log("Alterou registro: " & Identificador_Local, Tipo_Log.Alterar)
             End If
-
-            ' This can throw Campo_Obrigatorio_Branco, whose Nome_Campo is matched below.
-            Controlador.Gravar_Linha()
 
             ' The dirty check restarts from the saved state.
             _DChecker.Start()
@@ -357,10 +358,11 @@ Partial Public Class Tela_Configuracoes_Email
     End Sub
 
     Private Sub Botoes_Controle_Tela_Antes_Fechar(ByVal sender As Object, ByVal e As JaltaRioControls.ControleTelaEventArgs) Handles Botoes_Controle_Tela.Antes_Fechar
+        Dim Confirmou As Boolean = _DChecker.Confirma_Cancelar_Alteracoes(B_Gravar, "Existem alterações não gravadas. Deseja sair assim mesmo?", False)
         With e
-            .Cancelar = Not (_DChecker.Confirma_Cancelar_Alteracoes(B_Gravar, "Existem alterações não gravadas. Deseja sair assim mesmo?", False) AndAlso Not Abriu_Sem_Tela_Busca)
+            .Cancelar = Not (Confirmou AndAlso Not Abriu_Sem_Tela_Busca)
         End With
-        RaiseEvent Fechou_Tela()
+        If Confirmou Then RaiseEvent Fechou_Tela()
     End Sub
 
 #End Region
@@ -578,10 +580,11 @@ Partial Public Class Tela_Configuracoes_Email
     End Sub
 
     ''' <summary>
-    ''' Returns False when there is no search screen or when the user keeps the unsaved changes.
+    ''' Returns False when there is no search screen outside embedded mode or when the user keeps
+    ''' the unsaved changes.
     ''' </summary>
     Public Function Novo(Optional ByVal Verificar_DChecker As Boolean = False, Optional ByVal Novo_Codigo As Object = 0, Optional ByVal Ignorar_Foco As Boolean = False) As Boolean Implements ITela_Edicao_Local.Novo
-        If Tela_Busca Is Nothing Then Return False
+        If Tela_Busca Is Nothing AndAlso Not Abriu_Sem_Tela_Busca Then Return False
 
         If Verificar_DChecker AndAlso Not _DChecker.Confirma_Cancelar_Alteracoes(B_Gravar, "Existem alterações não gravadas. Deseja sair assim mesmo?", False) Then Return False
 
@@ -608,7 +611,7 @@ Partial Public Class Tela_Configuracoes_Email
         Setar_Foco(Novo_Codigo, Ignorar_Foco)
 
         ' When the control is not yet in the visual tree, the search screen is asked to show it.
-        If Me.Parent Is Nothing Then Tela_Busca.Exibe_Tela_Edicao()
+        If Me.Parent Is Nothing AndAlso Tela_Busca IsNot Nothing Then Tela_Busca.Exibe_Tela_Edicao()
 
         _DChecker.Pausado = False
 
