@@ -246,6 +246,8 @@ Public Class DockableScreen3
 
                             Grava_Log_V2(S9_Classe_Dados.Util.Log.[Enum].Acao_INTERMEDIARIO.INICIAR_OPERACAO, Nova_Entrada_Venda, Controlador.Entrada_Saida)
                         End If
+                    Else
+                        Sequencias_NAO_EFETIVADAS.Add(Controlador.Sequencia_Efetivacao_Gerada)
                     End If
 
                     ' A generated sequence of 0 means no return document was created, so it is
