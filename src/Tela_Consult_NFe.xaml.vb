@@ -150,8 +150,8 @@ Public Class Tela_Consult_NFe
     End Sub
 
     ''' <summary>
-    ''' An error takes the same path as completion: the wait is hidden, and Danfe is enabled or
-    ''' disabled from whatever reply is present.
+    ''' An error hides the wait and shows the exception; Danfe is enabled or disabled from whatever
+    ''' reply is present, as on completion.
     ''' </summary>
     Private Sub _Controlador_Erro(ByVal ex As Exception) Handles _Controlador.Erro
         Dim Retconssitnfe As String
@@ -168,6 +168,7 @@ Public Class Tela_Consult_NFe
                                                                                                                End If
                                                                                                            End If
                                                                                                            B_Danfe.Focus()
+                                                                                                           Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message,,,,,,, B_Voltar)
                                                                                                        End Sub, False, Nothing)
                                               End Sub))
     End Sub
