@@ -265,9 +265,9 @@ Private Sub Tela_Conta_Bancaria_Identificacao_KeyDown(sender As Object, e As Key
             Case Key.F2
                 ' F2 depends on the step: on step 0 it proceeds, on step 1 it saves.
                 If Me.B_Prosseguir.IsEnabled OrElse Me.B_Gravar.IsEnabled Then
-                    If Me.Slider_Menu.SelectedIndex = 0 Then
+                    If Me.Slider_Menu.SelectedIndex = 0 AndAlso Me.B_Prosseguir.IsEnabled Then
                         Me.B_Prosseguir_Click()
-                    ElseIf Me.Slider_Menu.SelectedIndex = 1 Then
+                    ElseIf Me.Slider_Menu.SelectedIndex = 1 AndAlso Me.B_Gravar.IsEnabled Then
                         Me.B_Gravar.Gravar(False)
                     End If
                 End If
