@@ -552,7 +552,7 @@ Public Class Tela_Conta_Caderno_Fecha_Conta
 
         With ssfdSaveFile
 
-            If .ShowDialog Then
+            If .ShowDialog = System.Windows.Forms.DialogResult.OK Then
 
                 If Not String.IsNullOrEmpty(.FileName) Then
 

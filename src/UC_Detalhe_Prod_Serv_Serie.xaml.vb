@@ -383,7 +383,7 @@ Partial Public Class UC_Detalhe_Prod_Serv_Serie
         Caixa_Salvar.FileName = Ambiente.Sistema.StartUpPath & "\" & "Séries.xls"
         Caixa_Salvar.Filter = "XLS (*.xls) | *.xls"
         With Caixa_Salvar
-            If .ShowDialog Then
+            If .ShowDialog = Forms.DialogResult.OK Then
                 If Not String.IsNullOrEmpty(Caixa_Salvar.FileName) Then
                     Caminho_Arquivo = Caixa_Salvar.FileName
                     Try
