@@ -162,9 +162,8 @@ Public Class Tela_Conta_Caderno_Lancamento
     End Sub
 
     Private Sub DataGrid_Resultados_PreviewSelecionChanged(sender As Object, e As PreviewSelectionChangedEventArgs) Handles DataGrid_Resultados.PreviewSelecionChanged
-        ' Only asks when a line is already selected. The first selection loads without a prompt.
-        If Me.DataGrid_Resultados.SelectedItem IsNot Nothing AndAlso
-            Not _DChecker.Confirma_Cancelar_Alteracoes(Me.B_Gravar, "As alterações não foram gravadas. Deseja carregar outro lançamento mesmo assim?", False) Then
+        ' Asks before any selection replaces pending changes, including an unsaved new entry.
+        If Not _DChecker.Confirma_Cancelar_Alteracoes(Me.B_Gravar, "As alterações não foram gravadas. Deseja carregar outro lançamento mesmo assim?", False) Then
             e.Cancelar = True
         End If
     End Sub
@@ -812,10 +811,12 @@ Public Class Tela_Conta_Caderno_Lancamento
                    Ordem_Movimento_Gerado As Integer?, Sequencia_Movimento_Gerado As Long?)
         Me.New()
         ' Prefill is deferred until the controller raises Pesquisa_Concluida, so the values land
-        ' after its own loading. The lambda is never detached, so every completed search reapplies
-        ' them.
+        ' after its own loading. The values are applied only on the first completed search.
+        Dim Prefill_Aplicado As Boolean = False
         AddHandler Me._Controlador.Pesquisa_Concluida,
             Sub(send, e)
+                If Prefill_Aplicado Then Return
+                Prefill_Aplicado = True
 #Region " Novo Lançamento "
                 Me.Controlador.Nova_Linha()
 #End Region
