@@ -315,7 +315,7 @@ Public Class Tela_Conta_Caderno_Manutencao
     ''' </summary>
     Private Sub Gravar_Log_Manutencao_V2()
         Dim Log As String = ""
-        Dim Valor_Formatado As Decimal = 0
+        Dim Valor_Formatado As String = ""
         Select Case Controlador.Tipo_Baixa
             Case Enumerador.Financeiro.Tipo_Baixa_Conta_Caderno.Desconto, Enumerador.Financeiro.Tipo_Baixa_Conta_Caderno.Acrescimo
                 Log = "Baixou '{0}' no Valor de: {1}"
