@@ -187,6 +187,12 @@ Public Class Tela_Contagem_Estoque
                             End Sub)
                     End If
                 End Sub)
+        Catch ex As Exception
+            Dim _Mensagem As String = ex.Message
+            Dispatcher.BeginInvoke(Sub()
+                                       Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", _Mensagem, Nothing, Nothing, False, "",
+                                                      Tamanhos_Dialogo_Modal.Normal, Nothing, B_Novo, Nothing, "", TextAlignment.Center, False, True, False)
+                                   End Sub)
         Finally
             Dispatcher.BeginInvoke(
                 Sub()
@@ -371,11 +377,13 @@ Public Class Tela_Contagem_Estoque
 
     Private Sub _Timer_Elapsed(sender As Object, e As ElapsedEventArgs) Handles _Timer.Elapsed
         Dispatcher.BeginInvoke(Sub()
-                                   Balao_Desacoplar.Ocultar(100, 0, Nothing, True)
+                                   Dim _Disparado As Timer = CType(sender, Timer)
+                                   _Disparado.Stop()
+                                   If _Disparado Is _Timer Then
+                                       Balao_Desacoplar.Ocultar(100, 0, Nothing, True)
+                                       _Timer = Nothing
+                                   End If
                                End Sub)
-
-        _Timer.Stop()
-        _Timer = Nothing
     End Sub
 
     ''' <summary>
@@ -389,6 +397,7 @@ Public Class Tela_Contagem_Estoque
 
         If _Rodar And Not Desacoplando Then
             Balao_Desacoplar.Exibir(100, 0, Nothing, True)
+            If _Timer IsNot Nothing Then _Timer.Stop()
             _Timer = New Timer
             _Timer.Interval = 5000
             _Timer.Start()
