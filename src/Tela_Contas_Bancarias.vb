@@ -118,7 +118,7 @@ Public Class Tela_Contas_Bancarias
             ' Replacing the binding and then assigning a local value leaves no binding on
             ' Visibility, so a data context cannot show the element again.
             Elemento.SetBinding(VisibilityProperty, CStr(Nothing))
-            Elemento.Visibility = Visibility.Hidden
+            Elemento.Visibility = Visibility.Collapsed
         End If
     End Sub
 
@@ -228,7 +228,7 @@ Public Class Tela_Contas_Bancarias
                     .Add(New Funcoes_Util_Dados.Log_Detalhado.Classe_Detalhe_Valores_Comparar_Log With {.Nome_Campo_Comparar = "Inativo", .Nome_Campo_Apresentar = "Inativo"})
                 End With
 
-                Log_Detalhado.Gravar_Log_Detalhado(Funcoes_Util_Dados.Modulo_Log.Administrativo, Enumerador.Tela_Origem_Logs.Caixa, Campos_Comparar, " Registro " & Me.Controlador.Linha.Codigo)
+                Log_Detalhado.Gravar_Log_Detalhado(Funcoes_Util_Dados.Modulo_Log.Administrativo, Enumerador.Tela_Origem_Logs.Conta_Bancaria, Campos_Comparar, " Registro " & Me.Controlador.Linha.Codigo)
             End If
 
             If EInsert Then
