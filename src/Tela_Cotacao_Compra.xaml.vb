@@ -160,6 +160,7 @@ Public Class Tela_Cotacao_Compra
                                                               Me._UC_Geral.Text_Descricao.Focus()
                                                           End If
                                                       End Sub)
+                           Else
                                Grava_Log_V2(Enum_Acao_INTERMEDIARIO.Consultado, "Encontrou um Registro Descrição:" & Me.Controlador_Cotacao.Linha.Descricao)
                            End If
                        End Sub)
@@ -171,6 +172,8 @@ Public Class Tela_Cotacao_Compra
         Else
             Me.MoveFocus(New TraversalRequest(FocusNavigationDirection.Next))
         End If
+
+        _Editando = False
 
         RaiseEvent Editar_Terminou()
 
