@@ -150,7 +150,7 @@ Public Class Tela_Cotacoes
                 _Comparar_Items.Add(New Funcoes_Util_Dados.Log_Detalhado.Classe_Detalhe_Valores_Comparar_Log With {.Nome_Campo_Comparar = "Cotacao", .Nome_Campo_Apresentar = "Cotação"})
                 _Comparar_Items.Add(New Funcoes_Util_Dados.Log_Detalhado.Classe_Detalhe_Valores_Comparar_Log With {.Nome_Campo_Comparar = "Data", .Nome_Campo_Apresentar = "Data"})
                 _Log_Detalhado.Gravar_Log_Detalhado(Funcoes_Util_Dados.Modulo_Log.Cadastros_Fixos,
-                                                        Enumerador.Tela_Origem_Logs.Tela_Moedas,
+                                                        Tela_Enum,
                                                         _Comparar_Items, " Registro " & _Controlador_Cotacoes.Detalhe_Moeda.Valor_Detalhe
             )
             End If
