@@ -201,7 +201,7 @@ Public Class DispatchScreen
                     Me.Habilita_Confirmar_Retorno = False
 
                     'Configura visibilidade do botão despacho
-                    Me.Habilita_Despacho = False
+                    Me.Habilita_Despacho = True
 
                     'Configura visibilidade do botão detalhes
                     Me.Habilita_Detalhes = True
@@ -278,6 +278,10 @@ Public Class DispatchScreen
     Private Sub Despacho_Concluido(ex As Exception) Handles _Controlador.Despacho_Concluido
 
         Me.Dispatcher.BeginInvoke(Sub()
+
+                                      If ex IsNot Nothing Then
+                                          Dim D As New Dialogo(Grid_Raiz, Tela_Em_Si, "Atenção", "Não foi possível despachar o(s) veículo(s) selecionado(s): " & ex.Message, {"Ok"}, {"Estilo_Botao_Busca"}, False, "Ok", Tamanhos_Dialogo_Modal.Medio, Nothing, Me.B_Despachar, False, "", True, False)
+                                      End If
 
                                   End Sub)
 
