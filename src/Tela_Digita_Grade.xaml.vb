@@ -336,6 +336,7 @@ Public Class Tela_Digita_Grade
     Private Sub Buscar_Cor_KeyDown(sender As Object, e As System.Windows.Input.KeyEventArgs) Handles Buscar_Cor.KeyDown
         e.Handled = True
         If e.Key = Key.Tab And e.KeyboardDevice.Modifiers = ModifierKeys.None Then
+            Seta_Proximo_Item_Ativo()
             Keyboard.Focus(Lista_Combinacao)
             Buscar_Cor.MoveFocus(New TraversalRequest(FocusNavigationDirection.Next))
             Return
@@ -346,6 +347,7 @@ Public Class Tela_Digita_Grade
     Private Sub B_Selecionar_KeyDown(sender As Object, e As System.Windows.Input.KeyEventArgs) Handles B_Ok.KeyDown
         e.Handled = True
         If e.Key = Key.Tab And e.KeyboardDevice.Modifiers = ModifierKeys.Shift Then
+            Seta_Anterior_Item_Ativo()
             Keyboard.Focus(Lista_Combinacao)
             B_Ok.MoveFocus(New TraversalRequest(FocusNavigationDirection.Previous))
             Return
