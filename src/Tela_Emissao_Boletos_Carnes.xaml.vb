@@ -233,6 +233,7 @@ Public Class Tela_Emissao_Boletos_Carnes
 
         Busca_Basico_Carne.Iniciar_Selecao(Of Classe_Busca_Basico_Carne)(Tela_Em_Si, Tela_Raiz, False, Botoes_Controle_Tela.Mostrar_Chanfro, False, True, True)
 
+        RemoveHandler Busca_Basico_Carne.Selecionou_Entidade, AddressOf Busca_Basico_Carne_Selecionou_Entidade
         AddHandler Busca_Basico_Carne.Selecionou_Entidade, AddressOf Busca_Basico_Carne_Selecionou_Entidade
 
 
