@@ -100,6 +100,8 @@ Public Class Tela_Emissao_Carne_Codigo_Barras_Saidas : Inherits UserControl
             ' Pesquisa_Concluida hides it.
             Ocultar_Tela(Tela_Espera)
 
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message)
+
         End Try
 
 
