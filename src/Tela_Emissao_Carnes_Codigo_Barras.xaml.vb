@@ -52,6 +52,8 @@ Public Class Tela_Emissao_Carne_Codigo_Barras
                         ' screen, validation messages and log entry as the button.
                         btnImprimir_Click()
                     End If
+                Else
+                    e.Handled = False
                 End If
             Case Key.F1
                 Arquivos_Ajuda.Abrir_Ajuda(Me.Tela_Enum)

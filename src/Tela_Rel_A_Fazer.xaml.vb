@@ -131,6 +131,8 @@ Public Class Tela_Rel_A_Fazer
                     If Me.btnImprimir.IsEnabled Then
                         btnImprimir_Click()
                     End If
+                Else
+                    e.Handled = False
                 End If
             Case Key.Escape
                 Botoes_Controle_Tela.Fechar()

@@ -33,6 +33,8 @@ Public Class Tela_Rel_Agenda : Inherits JaltaRioTela_Acoplavel
                     ' Going through IsEnabled keeps Ctrl+P from printing while the button is
                     ' disabled.
                     If btnImprimir.IsEnabled Then btnImprimir_Click()
+                Else
+                    e.Handled = False
                 End If
             ' Only Escape and P stay marked handled; every other key goes on to other handlers.
             Case Else

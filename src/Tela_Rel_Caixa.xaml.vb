@@ -141,8 +141,7 @@ Public Class Tela_Rel_Caixa
     End Sub
 
     Private Sub Tela_Rel_Caixa_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
-        ' Keys are marked handled by default and only keys other than P and Escape are passed on.
-        ' P without Ctrl is still swallowed.
+        ' Keys are marked handled by default and only keys other than Ctrl+P and Escape are passed on.
         e.Handled = True
         ' Masking the modifiers means Ctrl held together with Shift or Alt also counts.
         Dim Control_Pressionado = (Keyboard.PrimaryDevice.Modifiers And ModifierKeys.Control) = ModifierKeys.Control
@@ -155,6 +154,8 @@ Public Class Tela_Rel_Caixa
                     If btnImprimir.IsEnabled Then
                         Call btnImprimir_Click()
                     End If
+                Else
+                    e.Handled = False
                 End If
             Case Key.Escape
                 Call Botoes_Controle_Tela.Fechar()

@@ -274,6 +274,8 @@ Partial Public Class Tela_Rel_Conferencia_Cartoes_Caixa : Inherits JaltaRioTela_
 
                     End If
 
+                Else
+                    e.Handled = False
                 End If
 
             Case Key.Escape

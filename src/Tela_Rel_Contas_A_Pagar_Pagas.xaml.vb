@@ -247,6 +247,8 @@ Public Class Tela_Rel_Contas_A_Pagar_Pagas
                     If btnImprimir.IsEnabled Then
                         Imprimir()
                     End If
+                Else
+                    e.Handled = False
                 End If
 
             Case Key.Escape

@@ -152,6 +152,8 @@ Public Class ReceivableOverdueReportScreen
 
                     End If
 
+                Else
+                    e.Handled = False
                 End If
 
             Case Key.Escape

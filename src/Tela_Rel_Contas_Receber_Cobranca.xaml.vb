@@ -274,7 +274,7 @@ Partial Public Class Tela_Rel_Contas_Receber_Cobranca
 
     Private Sub Tela_Rel_Contas_Receber_Cobranca_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
 
-        ' Handled is set first and cleared only in Case Else, so P (with or without Ctrl) and
+        ' Handled is set first and cleared only in Case Else, so Ctrl+P and
         ' Escape never reach other handlers, even when printing is skipped.
         e.Handled = True
 
@@ -290,6 +290,8 @@ Partial Public Class Tela_Rel_Contas_Receber_Cobranca
 
                     End If
 
+                Else
+                    e.Handled = False
                 End If
 
             Case Key.Escape

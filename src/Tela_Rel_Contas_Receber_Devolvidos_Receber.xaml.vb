@@ -417,6 +417,8 @@ Public Class Tela_Rel_Contas_Receber_Devolvidos_Receber : Inherits JaltaRioTela_
                     If btnImprimir.IsEnabled Then
                         btnImprimir_Click()
                     End If
+                Else
+                    e.Handled = False
                 End If
             Case Key.Escape
                 Botoes_Controle_Tela.Fechar()

@@ -324,8 +324,8 @@ Public Class Tela_Rel_Credito_Cliente_Empresa
     End Sub
 
     Private Sub Tela_Rel_Credito_Cliente_Empresa_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
-        ' Every key starts out as handled, so a plain P without Ctrl is swallowed too. Only the
-        ' Case Else branch lets other keys keep routing.
+        ' Every key starts out as handled. P without Ctrl and the Case Else branch let keys keep
+        ' routing.
         e.Handled = True
         Dim controlPressionado As Boolean = (Keyboard.PrimaryDevice.Modifiers And ModifierKeys.Control) = ModifierKeys.Control
 
@@ -335,6 +335,8 @@ Public Class Tela_Rel_Credito_Cliente_Empresa
                 If controlPressionado = True Then
                     If btnImprimir.IsEnabled = True Then btnImprimir_Click()
 
+                Else
+                    e.Handled = False
                 End If
             Case Key.Escape
                 Botoes_Controle_Tela.Fechar()

@@ -27,6 +27,8 @@ Public Class Tela_Rel_Demonstrativo_Resultado
                     If btnImprimir.IsEnabled Then
                         btnImprimir_Click()
                     End If
+                Else
+                    e.Handled = False
                 End If
             Case Key.Escape
                 Me.Botoes_Controle_Tela.Fechar()

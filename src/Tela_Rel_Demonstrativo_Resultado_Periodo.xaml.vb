@@ -29,8 +29,7 @@ Public Class Tela_Rel_Demonstrativo_Resultado_Periodo
 #End Region
 
     Private Sub Tela_Rel_Demonstrativo_Resultado_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
-        ' Every key starts as handled and only unlisted keys are released, so P without Ctrl is
-        ' also marked handled.
+        ' Every key starts as handled and unlisted keys and P without Ctrl are released.
         e.Handled = True
         Dim CTRL As Boolean = (Keyboard.PrimaryDevice.Modifiers And ModifierKeys.Control) = ModifierKeys.Control
 
@@ -40,6 +39,8 @@ Public Class Tela_Rel_Demonstrativo_Resultado_Periodo
                     If btnImprimir.IsEnabled Then
                         btnImprimir_Click()
                     End If
+                Else
+                    e.Handled = False
                 End If
             Case Key.Escape
                 Botoes_Controle_Tela.Fechar()

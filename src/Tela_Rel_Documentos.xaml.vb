@@ -42,6 +42,8 @@ Public Class Tela_Rel_Documentos
                     If btnImprimir.IsEnabled Then
                         Controlador.Pesquisar_Documentos()
                     End If
+                Else
+                    e.Handled = False
                 End If
             Case Key.Escape
                 Botoes_Controle_Tela.Fechar()

@@ -374,6 +374,8 @@ Tela_ProdServ)
                         btnImprimir_Click()
                     End If
                     Exit Select
+                Else
+                    e.Handled = False
                 End If
                 e.Handled = False
             Case Key.Escape

@@ -202,7 +202,7 @@ Public Class Tela_Rel_Estoque
 
             Case Key.P
 
-                ' P without Ctrl is still marked handled but does nothing.
+                ' P without Ctrl is released to the focused control.
                 If Ctrl_Apertado Then
 
                     ' The shortcut follows the button's state, so a disabled button also blocks
@@ -213,6 +213,8 @@ Public Class Tela_Rel_Estoque
 
                     End If
 
+                Else
+                    e.Handled = False
                 End If
 
             Case Key.Escape

@@ -46,7 +46,7 @@ Public Class Tela_Rel_Faturas_Cheques_Descontados
     Private Sub Tela_Faturas_Cheques_Descontados_Relatorio_KeyDown(ByVal sender As Object,
                                                                    ByVal e As System.Windows.Input.KeyEventArgs) _
         Handles Me.KeyDown
-        ' The key is marked handled up front and released in Case Else, so only P and Escape are
+        ' The key is marked handled up front and released in Case Else, so only Ctrl+P and Escape are
         ' consumed and every other key keeps routing.
         e.Handled = True
         Dim Ctrl As Boolean = (Keyboard.PrimaryDevice.Modifiers And ModifierKeys.Control) = ModifierKeys.Control
@@ -56,6 +56,8 @@ Public Class Tela_Rel_Faturas_Cheques_Descontados
                     ' Going through IsEnabled means Ctrl+P cannot start a second print while one
                     ' is running, because the button stays disabled until the search ends.
                     If Me.btnImprimir.IsEnabled Then Me.btnImprimir_Click()
+                Else
+                    e.Handled = False
                 End If
             Case Key.Escape
                 If Botoes_Controle_Tela.IsEnabled Then Botoes_Controle_Tela.Fechar()

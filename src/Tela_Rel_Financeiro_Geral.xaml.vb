@@ -48,6 +48,8 @@ Partial Public Class Tela_Rel_Financeiro_Geral
                         ' enabled.
                         btnImprimir_Click()
                     End If
+                Else
+                    e.Handled = False
                 End If
 
             'Botão Cancelar

@@ -79,7 +79,7 @@ Partial Public Class FluxoCaixaFuturoScreen
 
     Private Sub Tela_Rel_Fluxo_Caixa_Futuro_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
 
-        ' P and Escape stay handled even when nothing runs. Only other keys pass on, through Case
+        ' Ctrl+P and Escape stay handled even when nothing runs. Only other keys pass on, through Case
         ' Else.
         e.Handled = True
         ' Ctrl is read from the keyboard device, not from e. The mask test also accepts Ctrl held
@@ -92,6 +92,8 @@ Partial Public Class FluxoCaixaFuturoScreen
                     If btnImprimir.IsEnabled = True Then
                         btnImprimir_Click(btnImprimir, New RoutedEventArgs())
                     End If
+                Else
+                    e.Handled = False
                 End If
             Case Key.Escape
                 If Me.Botoes_Controle_Tela.IsEnabled = True Then

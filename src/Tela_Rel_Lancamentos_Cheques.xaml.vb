@@ -54,6 +54,8 @@ Partial Public Class Tela_Rel_Lancamentos_Cheques
                     ' The shortcut checks the button's IsEnabled so it obeys the same state as a
                     ' click.
                     If btnImprimir.IsEnabled Then btnImprimir_Click()
+                Else
+                    e.Handled = False
                 End If
 
             Case Key.Escape

@@ -172,7 +172,7 @@ Partial Public Class Tela_Rel_Logs
     Private Sub Tela_Rel_Logs_KeyDown(sender As Object, e As System.Windows.Input.KeyEventArgs) Handles Me.KeyDown
 
         ' Marked handled up front and reset only in Case Else. The keys listed below stay handled
-        ' even when their branch does nothing, such as P without Ctrl.
+        ' even when their branch does nothing; P without Ctrl is released.
         e.Handled = True
 
         Dim ctrl As Boolean = ((Keyboard.PrimaryDevice.Modifiers And ModifierKeys.Control) = ModifierKeys.Control)
@@ -184,6 +184,8 @@ Partial Public Class Tela_Rel_Logs
 
                 If ctrl Then
                     If Me.btnImprimir.IsEnabled Then btnImprimir_Click()
+                Else
+                    e.Handled = False
                 End If
 
             Case Key.F1

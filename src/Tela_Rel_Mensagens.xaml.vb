@@ -149,6 +149,8 @@ Public Class Tela_Rel_Mensagens : Inherits JaltaRioTela_Acoplavel
                         btnImprimir_Click()
                     End If
 
+                Else
+                    e.Handled = False
                 End If
 
             Case Key.Escape

@@ -45,6 +45,8 @@ Public Class Tela_Rel_Resumo_Contas_Pagar_Receber
                     ' Obeys the same enabled state as the button, so the shortcut can't print when
                     ' a click couldn't.
                     If btnImprimir.IsEnabled Then btnImprimir_Click()
+                Else
+                    e.Handled = False
                 End If
             Case Key.Escape
                 Botoes_Controle_Tela.Fechar()

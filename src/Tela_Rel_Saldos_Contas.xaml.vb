@@ -119,7 +119,7 @@ Public Class Tela_Rel_Saldos_Contas
     End Sub
 
     Private Sub Tela_Rel_Saldos_Contas_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
-        ' Any P press is marked handled, with or without Ctrl; only keys in Case Else pass on.
+        ' Ctrl+P is marked handled; P without Ctrl and keys in Case Else pass on.
         e.Handled = True
         Dim Tecla_Ctrl As Boolean = (Keyboard.PrimaryDevice.Modifiers And ModifierKeys.Control) = ModifierKeys.Control
         Select Case e.Key
@@ -132,6 +132,8 @@ Public Class Tela_Rel_Saldos_Contas
                     If btnImprimir.IsEnabled Then
                         btnImprimir_Click()
                     End If
+                Else
+                    e.Handled = False
                 End If
 
             Case Key.Escape

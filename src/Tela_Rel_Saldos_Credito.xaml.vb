@@ -111,8 +111,8 @@ Public Class Tela_Rel_Saldos_Credito
 
     Private Sub Tela_Rel_Saldos_Credito_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
 
-        ' The key is marked handled up front and released in Case Else. So a plain P without Ctrl
-        ' is also swallowed.
+        ' The key is marked handled up front and released in Case Else and for a plain P
+        ' without Ctrl.
         e.Handled = True
 
         ' The modifiers are read from the keyboard device, not from the event arguments.
@@ -127,6 +127,8 @@ Public Class Tela_Rel_Saldos_Credito
                     If btnImprimir.IsEnabled = True Then
                         Call btnImprimir_Click()
                     End If
+                Else
+                    e.Handled = False
                 End If
 
             Case Key.Escape

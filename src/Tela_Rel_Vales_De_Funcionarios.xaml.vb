@@ -32,7 +32,7 @@ Private Tempo As Decimal = 100
 #Region "CONTROLES DE TELA"
 
     Private Sub Tela_Rel_Vales_De_Funcionarios_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
-        ' P and Escape stay handled whatever the modifiers or enabled state. Only other keys reach
+        ' Ctrl+P and Escape stay handled whatever the enabled state. Only other keys reach
         ' the parent.
         e.Handled = True
         Dim Ctrl As Boolean = (Keyboard.PrimaryDevice.Modifiers And ModifierKeys.Control) = ModifierKeys.Control
@@ -42,6 +42,8 @@ Private Tempo As Decimal = 100
                     ' This checks the same enabled state the button has, so Ctrl+P never prints
                     ' when a click could not.
                     If btnImprimir.IsEnabled Then btnImprimir_Click()
+                Else
+                    e.Handled = False
                 End If
             Case Key.Escape
                 If Botoes_Controle_Tela.IsEnabled Then Botoes_Controle_Tela.Fechar()

@@ -229,6 +229,8 @@ Public Class Tela_Rel_Vendas_Varios_Periodos_Sintetico
           ' Ctrl+P goes through the same path as the button, but only while the button is
           ' enabled.
           If B_Imprimir.IsEnabled Then btnImprimir_Click()
+        Else
+          e.Handled = False
         End If
 
       Case Key.Escape

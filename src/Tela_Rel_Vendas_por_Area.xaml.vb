@@ -47,6 +47,8 @@ Public Class Tela_Rel_Vendas_por_Area
                 ' the button is disabled.
                 If controleApertado AndAlso btnImprimir.IsEnabled Then
                     btnImprimir_Click()
+                ElseIf Not controleApertado Then
+                    e.Handled = False
                 End If
             Case Key.Escape
                 Botoes_Controle_Tela.Fechar()

@@ -41,6 +41,8 @@ Public Class Tela_Relatorio_Contas_Receber_Cartao_Credito
                     If BtnImprimir.IsEnabled Then
                         BtnImprimir_Click()
                     End If
+                Else
+                    e.Handled = False
                 End If
             Case Key.Escape
                 Botoes_Controle_Tela.Fechar()

@@ -188,6 +188,8 @@ Public Class Tela_Relatorio_Contas_Receber_Cartao_Credito_Vendedor
                     If BtnImprimir.IsEnabled Then
                         btnImprimir_Click()
                     End If
+                Else
+                    e.Handled = False
                 End If
             Case Key.Escape
                 Botoes_Controle_Tela.Fechar()
