@@ -45,6 +45,8 @@ Partial Public Class Tela_Encomenda_Valida_Estoque
 
         Catch Exc As Campo_Incorreto
 
+            Msg_Erro = Exc.Message
+
             Select Case Exc.Nome_Campo
 
                 Case "Encomenda"
