@@ -111,8 +111,8 @@ Public Class Tela_Encomenda_Valida_Estoque
         If Tela_Busca IsNot Nothing Then
             Dim HostWindow As Window = Janela_Responsavel
             Dim Screen As FrameworkElement = Me
-            Dim ExpandedHeight As Decimal = 250 + (Tela_Busca.Padding.Right + Tela_Busca.Padding.Left)
-            Dim ExpandedWidth As Decimal = 650 + (Tela_Busca.Padding.Top + Tela_Busca.Padding.Bottom)
+            Dim ExpandedHeight As Decimal = 250 + (Tela_Busca.Padding.Top + Tela_Busca.Padding.Bottom)
+            Dim ExpandedWidth As Decimal = 650 + (Tela_Busca.Padding.Right + Tela_Busca.Padding.Left)
 
             With Tela_Busca
                 ' When the panel leaves the tree, the screen shrinks back to the minimum size
