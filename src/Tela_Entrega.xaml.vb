@@ -586,6 +586,8 @@ Partial Public Class DeliveryScreen
 
     Private Sub Exibir_Tela_Enviar_Email(Itens As Stack(Of View_Movimento_Resumo_NFe))
 
+        If Itens.Count = 0 Then Exit Sub
+
         Dim Classe_NFe_Atual As New Classe_Movimento_NFe With {.Item_Selecionado = Itens.Pop}
 
         Dim Tela = New UC_Movimento_Enviar_Email_NFe(Grid_Raiz, Tela_Em_Si, Classe_NFe_Atual, Identificacao_Documento.Saida)
