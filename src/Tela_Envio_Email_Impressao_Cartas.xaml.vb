@@ -56,6 +56,7 @@ Public Class Tela_Envio_Email_Impressao_Cartas
     ''' </summary>
     Public Shadows Async Sub Editar(ByVal Valor_Localizar As Object, Optional ByVal Volta_Primeira_Aba As Boolean = True, Optional Procura_Codigo As Object = 0, Optional Usar_Ordem As Boolean = False)
 
+        Try
         Await Task.Run(
             Sub()
                 ' Acha1 runs off the UI thread. Any WPF control or dialog work from here must go
@@ -79,6 +80,29 @@ Public Class Tela_Envio_Email_Impressao_Cartas
                         End Sub)
                 End If
             End Sub)
+
+        Catch ex As Exception
+
+            S9_Funcoes.Dialogo.Exibir(Tela_Raiz,
+                                      Tela_Em_Si,
+                                      "Atenção",
+                                      ex.Message,
+                                      Nothing,
+                                      Nothing,
+                                      False,
+                                      "",
+                                      S9_Funcoes.Tamanhos_Dialogo_Modal.Pequeno,
+                                      Nothing,
+                                      B_Novo,
+                                      Nothing,
+                                      "",
+                                      TextAlignment.Center,
+                                      False,
+                                      True,
+                                      False)
+            Return
+
+        End Try
 
         ' Captura o UserControl que está selecionado
         Dim UC = CType(Slider_Menu.SelectedItem, JaltaRioControls.JaltaRioSliderItem).UserControl
@@ -211,7 +235,7 @@ Public Class Tela_Envio_Email_Impressao_Cartas
                                                                               If(Insercao,
                                                                                  S9_Funcoes.Seguranca.Classe_Segurancas.Tipo_Funcao.Insercao,
                                                                                  S9_Funcoes.Seguranca.Classe_Segurancas.Tipo_Funcao.Edicao),
-                                                                              B_Apagar,
+                                                                              B_Gravar,
                                                                               "",
                                                                               True) Then
 
