@@ -28,6 +28,7 @@ Public Class EscritorioMensagensView
     Private WithEvents _Tela_Mensagens As UC_Escritorio_Mensagem_Configuracao_Mensagens
 
     Private WithEvents _Timer As Timers.Timer
+    Private _Mensagem_Timer As S9_Classe_Dados.View_Mensagens
     Private WithEvents _Controlador As Classe_Mensagens
     ''' <summary>
     ''' Created on first access. The constructor sets it as the DataContext, so it exists from
@@ -374,6 +375,7 @@ Public Class EscritorioMensagensView
     ''' </summary>
     Private Sub Lista_Mensagens_SelectionChanged(ByVal sender As System.Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs) Handles Lista_Mensagens.SelectionChanged
         _Timer.Stop()
+        _Mensagem_Timer = Nothing
         If Me.Lista_Mensagens.SelectedItem Is Nothing Then
             Exit Sub
         End If
@@ -387,7 +389,10 @@ Public Class EscritorioMensagensView
         End If
 
         If _Mensagem_View.Informacoes_Mensagem_Usuario_Logado IsNot Nothing Then
-            If _Mensagem_View.Informacoes_Mensagem_Usuario_Logado.Lida = False Then _Timer.Start()
+            If _Mensagem_View.Informacoes_Mensagem_Usuario_Logado.Lida = False Then
+                _Mensagem_Timer = _Mensagem_View
+                _Timer.Start()
+            End If
         End If
 
     End Sub
@@ -401,6 +406,7 @@ Public Class EscritorioMensagensView
         If Not Ambiente.Seguranca.Habilita_Corporate Then
             Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", Ambiente.Sistema.Mensagem_Padrao_Para_Corporate, Nothing, Nothing, False, "",
                            Tamanhos_Dialogo_Modal.Padrao, Nothing, B_Atualizar, Nothing, "", TextAlignment.Center, False, True, False)
+            Me.Combo_Escrever.SelectedIndex = -1
             Exit Sub
         End If
         ' The ComboBoxItem text is parsed into Tipo_Nova_Mensagem by Ex_Enumeradores.Ler_Item, so
@@ -426,14 +432,14 @@ Public Class EscritorioMensagensView
     ''' <summary>
     ''' System.Timers.Timer raises Elapsed on a thread-pool thread, so the work is marshalled to the
     ''' UI thread with Dispatcher.BeginInvoke. Stopping first makes each countdown fire only once.
-    ''' The selection is read again inside the lambda because it may have changed while the call was
-    ''' queued.
+    ''' Inside the lambda the selection is compared with the message that started the countdown,
+    ''' because it may have changed while the call was queued.
     ''' </summary>
     Private Sub _Timer_Elapsed(ByVal sender As Object, ByVal e As Timers.ElapsedEventArgs) Handles _Timer.Elapsed
         _Timer.Stop()
         Try
             Me.Dispatcher.BeginInvoke(Sub()
-                                          If Me.Lista_Mensagens.SelectedItem Is Nothing Then Exit Sub
+                                          If Me.Lista_Mensagens.SelectedItem Is Nothing OrElse Me.Lista_Mensagens.SelectedItem IsNot _Mensagem_Timer Then Exit Sub
                                           Controlador.Alternar_Mensagem_Lida(DirectCast(Me.Lista_Mensagens.SelectedItem, S9_Classe_Dados.View_Mensagens))
                                       End Sub)
         Catch ex As Exception
@@ -494,14 +500,15 @@ Public Class EscritorioMensagensView
 
     ''' <summary>
     ''' The checkbox binds Marcada OneWay, so the new state is read from the clicked CheckBox and
-    ''' applied through the controller rather than by the binding. It acts on the grid's
-    ''' SelectedItem.
+    ''' applied through the controller rather than by the binding. It acts on the row bound to
+    ''' the clicked CheckBox.
     ''' </summary>
     Private Sub B_Mensagem_Marcada_Checked(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
-        If Me.Lista_Mensagens.SelectedItem Is Nothing Then
+        Dim mensagem_clicada = TryCast(DirectCast(e.OriginalSource, CheckBox).DataContext, S9_Classe_Dados.View_Mensagens)
+        If mensagem_clicada Is Nothing Then
             Exit Sub
         End If
-        Marcar_Desmaracar_Mensagem(DirectCast(Me.Lista_Mensagens.SelectedItem, S9_Classe_Dados.View_Mensagens), CBool(DirectCast(e.OriginalSource, CheckBox).IsChecked))
+        Marcar_Desmaracar_Mensagem(mensagem_clicada, CBool(DirectCast(e.OriginalSource, CheckBox).IsChecked))
     End Sub
 
 #End Region
