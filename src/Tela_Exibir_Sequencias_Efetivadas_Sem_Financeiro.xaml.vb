@@ -33,6 +33,7 @@ Public Class Tela_Exibir_Sequencias_Efetivadas_Sem_Financeiro
     Private Sub Tela_Exibir_Sequencias_Efetivadas_Sem_Financeiro_Loaded(sender As Object, e As Windows.RoutedEventArgs) Handles Me.Loaded
         Static primeira_tela As Boolean = False
         If primeira_tela Then Exit Sub
+        primeira_tela = True
 
         MoveFocus(New System.Windows.Input.TraversalRequest(System.Windows.Input.FocusNavigationDirection.Next))
     End Sub
