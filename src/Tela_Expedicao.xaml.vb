@@ -342,6 +342,8 @@ Partial Public Class DockedScreen2
                 B_Detalhe_Item.IsEnabled = _Item_Selecionado.Linha_Banco_Dados.Lista_Lote.Count > 0
             Case Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Serie)
                 B_Detalhe_Item.IsEnabled = _Item_Selecionado.Linha_Banco_Dados.Lista_Serie.Count > 0
+            Case Else
+                B_Detalhe_Item.IsEnabled = False
         End Select
     End Sub
 
@@ -396,8 +398,12 @@ Partial Public Class DockedScreen2
                             ' Serial and lot items are confirmed only when the detail screen
                             ' reports Concluido, and always for their full quantity.
                             _Item_Selecionado.Linha_Banco_Dados.Qtde_Conferir = _Item_Selecionado.Linha_Banco_Dados.Quantidade
-                            Controlador.Confirmar_Item_Conferencia(_Item_Selecionado)
-                            Campo_Visualizar_Codigo.Focus()
+                            Try
+                                Controlador.Confirmar_Item_Conferencia(_Item_Selecionado)
+                                Campo_Visualizar_Codigo.Focus()
+                            Catch ex As Exception
+                                Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Foco_Acessibilidade:=Campo_Visualizar_Codigo)
+                            End Try
                         End Sub
                 Exibir_Tela(_Tela_Serie, Tela_Raiz, Tela_Em_Si)
             Case Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Lote)
@@ -409,8 +415,12 @@ Partial Public Class DockedScreen2
                 AddHandler _Tela_Lote.Concluido,
                         Sub()
                             _Item_Selecionado.Linha_Banco_Dados.Qtde_Conferir = _Item_Selecionado.Linha_Banco_Dados.Quantidade
-                            Controlador.Confirmar_Item_Conferencia(_Item_Selecionado)
-                            Campo_Visualizar_Codigo.Focus()
+                            Try
+                                Controlador.Confirmar_Item_Conferencia(_Item_Selecionado)
+                                Campo_Visualizar_Codigo.Focus()
+                            Catch ex As Exception
+                                Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Foco_Acessibilidade:=Campo_Visualizar_Codigo)
+                            End Try
                         End Sub
 
                 _Tela_Lote.Item_Atual = _Item_Selecionado
@@ -420,7 +430,11 @@ Partial Public Class DockedScreen2
             Case Else
                 ' Items without serials or lots are confirmed at once for their full quantity.
                 _Item_Selecionado.Linha_Banco_Dados.Qtde_Conferir = _Item_Selecionado.Linha_Banco_Dados.Quantidade
-                Controlador.Confirmar_Item_Conferencia(_Item_Selecionado)
+                Try
+                    Controlador.Confirmar_Item_Conferencia(_Item_Selecionado)
+                Catch ex As Exception
+                    Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Foco_Acessibilidade:=Campo_Visualizar_Codigo)
+                End Try
 
         End Select
     End Sub
