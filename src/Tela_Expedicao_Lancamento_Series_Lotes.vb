@@ -43,8 +43,8 @@ Public Class Tela_Expedicao_Lancamento_Series_Lotes(Of Tipo_Linha As Movimento_I
 
                 ' Example: with a padding of 10 on every side, Height_Minimo = 820 and
                 ' Width_Minimo = 994.
-                Height_Minimo = 800 + (.Padding.Right + .Padding.Left)
-                Width_Minimo = 974 + (.Padding.Top + .Padding.Bottom)
+                Height_Minimo = 800 + (.Padding.Top + .Padding.Bottom)
+                Width_Minimo = 974 + (.Padding.Right + .Padding.Left)
 
                 ' When the search screen leaves, this screen shrinks back to Tela_Raiz's minimum
                 ' size over 100 ms. It then pins that size explicitly so the final value does not
