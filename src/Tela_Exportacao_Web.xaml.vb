@@ -75,6 +75,8 @@ Public Class Tela_Exportacao_Web
     Private Async Sub Exportar()
         ' Exportar runs on a pool thread so the screen stays responsive. Await resumes on the UI
         ' thread, and any exception from Exportar is rethrown there.
+        _Espera_Circular = New Espera_Circular
+        Modulo_Animacoes.Exibir_Tela(_Espera_Circular, Tela_Raiz, Tela_Em_Si)
         Await Task.Run(Sub() _Controlador.Exportar())
     End Sub
 
