@@ -17,6 +17,7 @@ Public Class Tela_Exportar_Saidas
 
     Private Height_Original As Decimal = 0
     Private Width_Original As Decimal = 0
+    Private Width_Janela_Original As Double = 0
     ''' <summary>
     ''' These are the size, in device-independent units, the screen grows to while a lookup list is
     ''' open.
@@ -86,6 +87,9 @@ Public Class Tela_Exportar_Saidas
         ' growth animation changes the size.
         Height_Original = Elemento.ActualHeight
         Width_Original = Elemento.ActualWidth
+        If TypeOf Janela_Principal Is JaltaRioJanela_Host Then
+            Width_Janela_Original = Janela_Principal.Width
+        End If
 
         Animar_Altura(Elemento, Height_Original, Altura_Detalhe, Nothing, Const_Animacao, 0,
                       Sub()
@@ -113,6 +117,11 @@ Public Class Tela_Exportar_Saidas
                        Sub()
                            Elemento.Width = Width_Original
                        End Sub, True)
+
+        Dim Janela_Principal As Window = Janela_Responsavel
+        If TypeOf Janela_Principal Is JaltaRioJanela_Host Then
+            Janela_Principal.Width = Width_Janela_Original
+        End If
 
     End Sub
 
