@@ -45,6 +45,8 @@ Public Class LoyaltyPointsScreen
     Private WithEvents _Cad_Cliente As Tela_Cli_For
     Protected WithEvents DChecker As New DirtyChecker
     Private WithEvents _Pesquisa_Fornecedor_Cliente As Tela_Busca_Simples(Of S9DbContext, Cli_For, Cli_For_Movimento, Classe_Cli_For, Tela_Cli_For)
+    Private _Funcao_Minimizar_Atual As RoutedEventHandler
+    Private _Funcao_Maximizar_Atual As RoutedEventHandler
 
     Public Sub New()
         ' Esta chamada é exigida pelo designer.
@@ -186,8 +188,8 @@ Public Class LoyaltyPointsScreen
 
             ' Target size of the screen while the search is open. With a padding of 10 on every
             ' side this gives 432 + 20 = 452 high and 808 + 20 = 828 wide.
-            Dim _targetHeight As Decimal = 432 + (_Pesquisa_Fornecedor_Cliente.Padding.Right + _Pesquisa_Fornecedor_Cliente.Padding.Left)
-            Dim _targetWidth As Decimal = 808 + (_Pesquisa_Fornecedor_Cliente.Padding.Top + _Pesquisa_Fornecedor_Cliente.Padding.Bottom)
+            Dim _targetHeight As Decimal = 432 + (_Pesquisa_Fornecedor_Cliente.Padding.Top + _Pesquisa_Fornecedor_Cliente.Padding.Bottom)
+            Dim _targetWidth As Decimal = 808 + (_Pesquisa_Fornecedor_Cliente.Padding.Right + _Pesquisa_Fornecedor_Cliente.Padding.Left)
 
             Dim Funcao_Minimizar As RoutedEventHandler = Sub()
                                                              ' Shrinks back to Tela_Raiz's minimum size when the
@@ -220,6 +222,10 @@ Public Class LoyaltyPointsScreen
                                                                                              End Sub, False)
                                                          End Sub
 
+            If _Funcao_Minimizar_Atual IsNot Nothing Then RemoveHandler _Pesquisa_Fornecedor_Cliente.Unloaded, _Funcao_Minimizar_Atual
+            If _Funcao_Maximizar_Atual IsNot Nothing Then RemoveHandler _Pesquisa_Fornecedor_Cliente.Loaded, _Funcao_Maximizar_Atual
+            _Funcao_Minimizar_Atual = Funcao_Minimizar
+            _Funcao_Maximizar_Atual = Funcao_Maximizar
             AddHandler _Pesquisa_Fornecedor_Cliente.Unloaded, Funcao_Minimizar
             AddHandler _Pesquisa_Fornecedor_Cliente.Loaded, Funcao_Maximizar
 
