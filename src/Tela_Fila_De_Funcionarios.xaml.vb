@@ -67,6 +67,7 @@ Public Class Tela_Fila_De_Funcionarios
             Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "Ocorreu um erro ao carregar a lista de funcionários desta saída, abre-a novamente.", Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, Nothing, Sub() Me.MoveFocus(New TraversalRequest(FocusNavigationDirection.Next)), "", Windows.TextAlignment.Center, False, True, False)
         End Try
 
+        Me._Controlador_Checkout = Nothing
         ' Anima a saida e fecha no CallBack
         Ocultar_Tela(Me, 300, 0, True, Sub() RaiseEvent Fechou_Tela(), False, Nothing)
 
@@ -95,6 +96,7 @@ Public Class Tela_Fila_De_Funcionarios
             ' Only a changed list hides this screen and reloads the transaction, inside the hide
             ' callback. An unchanged result leaves the screen open.
             If Controlador.Controlador_Checkout.Verifica_Se_Alterou Then
+                Me._Controlador_Checkout = Nothing
                 Ocultar_Tela(Me, 300, 0, True, Sub()
                                                    Try
                                                        Me.Carregar_Movimento()
