@@ -84,10 +84,11 @@ Partial Public Class Tela_Financeiro_Conciliacao_Bancaria
 
             Try
                 ' The setter raises PropertyChanged. If reading fails, the previous Lancamentos
-                ' stay as they were and no message is shown.
+                ' are cleared and the error message is shown.
                 Lancamentos = Classe_Nex.Le_Arquivo_Extrato_Bancario(Retorno_Busca_Banco.Text)
             Catch ex As Exception
-
+                Lancamentos = New ObjectModel.ObservableCollection(Of Nexx_Lanc_Bancario)
+                S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message)
             End Try
         End With
 
@@ -135,9 +136,17 @@ Partial Public Class Tela_Financeiro_Conciliacao_Bancaria
         Task.Run(Sub()
                      ' Loads the recorded entries for the chosen date and account, then merges
                      ' them with the statement lines read from the file.
-                     _Lancamentos_Tela = Classe_Nex.Le_Lancamentos_Bancarios(DatUltima, _Detalhe_Conta.Valor_Salvar)
+                     Try
+                         _Lancamentos_Tela = Classe_Nex.Le_Lancamentos_Bancarios(DatUltima, _Detalhe_Conta.Valor_Salvar)
 
-                     _Lancamentos_Tela = Classe_Nex.Junta_Lancamentos_Bancarios(_Lancamentos_Tela, _Lancamentos)
+                         _Lancamentos_Tela = Classe_Nex.Junta_Lancamentos_Bancarios(_Lancamentos_Tela, _Lancamentos)
+                     Catch ex As Exception
+                         Dispatcher.BeginInvoke(Sub()
+                                                    Call S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(Espera, 300)
+                                                    S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message)
+                                                End Sub)
+                         Exit Sub
+                     End Try
 
                      ' The wait overlay is hidden only after the merged list has been published to
                      ' the grid.
