@@ -491,15 +491,21 @@ Partial Public Class DockableScreen2
 
         Dim Ordem_Funcionario As Integer = 0
 
-        ' This spinner is hidden only by Concluiu_Busca when Pesquisa_Concluida is raised.
-        _Espera_Circular = Exibir_Espera(Tela_Raiz, Tela_Em_Si, 300, 0, True)
-
         ' The text box holds the employee Ordem. Empty text searches with 0.
         If Funcionario.Text <> "" Then
 
-            Ordem_Funcionario = CInt(Funcionario.Text)
+            If Not Integer.TryParse(Funcionario.Text, Ordem_Funcionario) Then
+
+                Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", "Funcionário inválido.", Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Grande, Nothing, Funcionario, Nothing, "", TextAlignment.Center, False, True, False)
+
+                Exit Sub
+
+            End If
 
         End If
+
+        ' This spinner is hidden only by Concluiu_Busca when Pesquisa_Concluida is raised.
+        _Espera_Circular = Exibir_Espera(Tela_Raiz, Tela_Em_Si, 300, 0, True)
 
 
         Controlador.Pesquisar(, Ordem_Funcionario,)
