@@ -347,13 +347,13 @@ Partial Public Class Tela_Financeiro_Minha_Lista_Custodia_Cheques
         ' Verificação se já existe algum tipo de conta diferente na Minha Lista
         '--------------------------------------------------------------------------------------------------------------------------------------------------------------
         If Me.Controlador.Minha_Lista.Count > 0 Then
-            ' Only the first item of Minha_Lista and the first item of Lista_Filtrada are
+            ' Only the first item of Minha_Lista and the first item of Lista_Filtrada_Selecionados are
             ' compared. The add is refused when exactly one of the two is a cheque, and two
             ' non-cheque types are let through.
             If (Me.Controlador.Minha_Lista.First.Tipo_Conta = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Financeiro.Tipos_Conta.Cheque) And
-                Me.Controlador.Lista_Filtrada.First.Tipo_Conta <> JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Financeiro.Tipos_Conta.Cheque)) OrElse
+                Me.Controlador.Lista_Filtrada_Selecionados.First.Tipo_Conta <> JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Financeiro.Tipos_Conta.Cheque)) OrElse
                (Me.Controlador.Minha_Lista.First.Tipo_Conta <> JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Financeiro.Tipos_Conta.Cheque) And
-                Me.Controlador.Lista_Filtrada.First.Tipo_Conta = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Financeiro.Tipos_Conta.Cheque)) Then
+                Me.Controlador.Lista_Filtrada_Selecionados.First.Tipo_Conta = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Ambiente.Enumerador.Financeiro.Tipos_Conta.Cheque)) Then
                 S9_Funcoes.Dialogo.Exibir(Me.Tela_Raiz,
                                           Me.Tela_Em_Si,
                                           "Atenção",
