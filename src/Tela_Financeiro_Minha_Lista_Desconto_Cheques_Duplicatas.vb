@@ -420,11 +420,11 @@ Partial Public Class Tela_Financeiro_Minha_Lista_Desconto_Cheques_Duplicatas
                            "Selecione ao menos um registro para incluir na lista.")
         Else
             If (Me.Controlador.Minha_Lista.Count > 0) Then
-                ' The type of the first item in Minha_Lista is compared with the first item of
-                ' Lista_Filtrada. Cheques and non-cheques cannot be mixed, and an empty
+                ' The type of the first item in Minha_Lista is compared with the first selected
+                ' item of Lista_Filtrada. Cheques and non-cheques cannot be mixed, and an empty
                 ' Minha_Lista skips the check.
-                If (((Me.Controlador.Minha_Lista.First.Tipo_Conta = Ler_Codigo(Enumerador.Financeiro.Tipos_Conta.Cheque)) And (Me.Controlador.Lista_Filtrada.First.Tipo_Conta <> Ler_Codigo(Enumerador.Financeiro.Tipos_Conta.Cheque))) OrElse _
-                    ((Me.Controlador.Minha_Lista.First.Tipo_Conta <> Ler_Codigo(Enumerador.Financeiro.Tipos_Conta.Cheque)) And (Me.Controlador.Lista_Filtrada.First.Tipo_Conta = Ler_Codigo(Enumerador.Financeiro.Tipos_Conta.Cheque)))) Then
+                If (((Me.Controlador.Minha_Lista.First.Tipo_Conta = Ler_Codigo(Enumerador.Financeiro.Tipos_Conta.Cheque)) And (Me.Controlador.Lista_Filtrada_Selecionados.First.Tipo_Conta <> Ler_Codigo(Enumerador.Financeiro.Tipos_Conta.Cheque))) OrElse _
+                    ((Me.Controlador.Minha_Lista.First.Tipo_Conta <> Ler_Codigo(Enumerador.Financeiro.Tipos_Conta.Cheque)) And (Me.Controlador.Lista_Filtrada_Selecionados.First.Tipo_Conta = Ler_Codigo(Enumerador.Financeiro.Tipos_Conta.Cheque)))) Then
                     Dialogo.Exibir(Me.Tela_Raiz,
                                    Me.Tela_Em_Si,
                                    "Atenção",

@@ -88,7 +88,7 @@ Public MustInherit Class Tela_Financeiro_Minha_Lista_Devolucao
     Protected Overrides Sub B_Adicionar_Click()
         If Controlador.Lista_Filtrada_Selecionados.Count = 0 Then
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", "Selecione ao menos um registro para incluir na lista.",,,, , Raiz_Dialogo_Interno:="", Alinhamento_Texto:=TextAlignment.Center)
-        ElseIf Controlador.Minha_Lista.Count > 0 AndAlso ((Controlador.Minha_Lista.First.Tipo_Conta = Ex_Enumeradores.Ler_Codigo(Tipos_Conta.Cheque_Prazo) And Controlador.Lista_Filtrada.First.Tipo_Conta <> Ex_Enumeradores.Ler_Codigo(Tipos_Conta.Cheque_Prazo)) OrElse (Controlador.Minha_Lista.First.Tipo_Conta <> Ex_Enumeradores.Ler_Codigo(Tipos_Conta.Cheque_Prazo) And Controlador.Lista_Filtrada.First.Tipo_Conta = Ex_Enumeradores.Ler_Codigo(Tipos_Conta.Cheque_Prazo))) Then
+        ElseIf Controlador.Minha_Lista.Count > 0 AndAlso ((Controlador.Minha_Lista.First.Tipo_Conta = Ex_Enumeradores.Ler_Codigo(Tipos_Conta.Cheque_Prazo) And Controlador.Lista_Filtrada_Selecionados.First.Tipo_Conta <> Ex_Enumeradores.Ler_Codigo(Tipos_Conta.Cheque_Prazo)) OrElse (Controlador.Minha_Lista.First.Tipo_Conta <> Ex_Enumeradores.Ler_Codigo(Tipos_Conta.Cheque_Prazo) And Controlador.Lista_Filtrada_Selecionados.First.Tipo_Conta = Ex_Enumeradores.Ler_Codigo(Tipos_Conta.Cheque_Prazo))) Then
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", "Apenas um tipo de conta pode ser adicionado à 'Minha Lista'.",,,,,, Alinhamento_Texto:=TextAlignment.Center)
         Else
             MyBase.B_Adicionar_Click()
