@@ -62,8 +62,8 @@ Public Class Tela_Financeiro_Minha_Lista_Devolucao_Descontados
             ' Each account's fee is moved into _Valores_Taxa_Contas and zeroed before the payment
             ' screen is built, so the payment works from the accounts without their fee.
             ' Dictionary.Add throws on a repeated Ordem, which the Catch below shows as a dialog.
-            ' The dictionary is emptied at the start of Clicou_Executar_Acao and on payment
-            ' cancel.
+            ' The dictionary is emptied at the start of Clicou_Executar_Acao, on payment cancel
+            ' and, after the fees are put back, when this handler fails.
             Controlador_Devolucao.Lista_Cheques.ForEach(Sub(F As S9_Classe_Dados.IFinanceiro_Contas)
                                                             _Valores_Taxa_Contas.Add(F.Ordem, F.Valor_Taxa)
                                                             F.Valor_Taxa = 0
@@ -95,6 +95,14 @@ Public Class Tela_Financeiro_Minha_Lista_Devolucao_Descontados
             Controlador_Devolucao.Detalhe_Caixa.Valor_Salvar = Antigo_Valor_Salvar
             Controlador_Devolucao.Descricao_Historico = Descricao_Historico
         Catch ex As Exception
+            For Each F As S9_Classe_Dados.IFinanceiro_Contas In Controlador_Devolucao.Lista_Cheques
+                Dim Taxa As Decimal
+                If _Valores_Taxa_Contas.TryGetValue(F.Ordem, Taxa) Then
+                    F.Valor_Taxa = Taxa
+                    _Valores_Taxa_Contas.Remove(F.Ordem)
+                End If
+            Next
+            _Valores_Taxa_Contas.Clear()
             Dim Dialogo As New S9_Funcoes.Dialogo(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message)
         End Try
     End Sub
