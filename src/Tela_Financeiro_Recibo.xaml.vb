@@ -192,7 +192,7 @@ Public Class Tela_Financeiro_Recibo
             Dim Tela_Abertura_Carregamento As New S9_Funcoes.Espera_Circular
             Modulo_Animacoes.Exibir_Tela(Tela_Abertura_Carregamento, Tela_Raiz_Recibo, Tela_Em_Si_Recibo, _Callback:=Sub()
 
-                                                                                                                         Monta_Log(True)
+                                                                                                                         Monta_Log(False)
                                                                                                                          Seleciona_Layout()
                                                                                                                      End Sub)
         Catch ex As Exception
