@@ -61,6 +61,7 @@ Public Class Tela_Financeiro_Recibo_Varias_Contas
     Private Sub B_Imprimir_Padrao_Click(sender As Object, e As Windows.RoutedEventArgs) Handles B_Imprimir_Padrao.Click
         Dim Mensagem As String = ""
         Dim Controle As Control = B_Imprimir_Padrao
+        Dim Estado_Janela_Anterior As WindowState = Janela_Responsavel.WindowState
         Try
             'Está abrindo a tela do windows de imppressao em segundo plano (atras da tela do Janela_responsavel.ClientPrinter.
             '    Minimizar o Janela_Reponsavel , depois retaurar ele!
@@ -160,6 +161,7 @@ Public Class Tela_Financeiro_Recibo_Varias_Contas
         End Try
         ' Reached only on failure. Controle is the print button unless a validation case above
         ' matched a field.
+        Janela_Responsavel.WindowState = Estado_Janela_Anterior
         Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", Mensagem, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, Controle, Nothing, "", TextAlignment.Center, False, True, False)
     End Sub
 
