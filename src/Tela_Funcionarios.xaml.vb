@@ -339,8 +339,8 @@ Partial Public Class Tela_Funcionarios
     Private Sub Botoes_Controle_Tela_Antes_Fechar(ByVal sender As Object, ByVal e As ControleTelaEventArgs) Handles Botoes_Controle_Tela.Antes_Fechar
 
         ' A VB Static local in an instance method lives as long as this instance. Once set, every
-        ' later Antes_Fechar returns at once and leaves e.Cancelar untouched, so the prompt runs
-        ' at most once.
+        ' later Antes_Fechar returns at once and leaves e.Cancelar untouched, so the prompt is not
+        ' repeated after the user has agreed to close.
         Static _antesFecharConcluido As Boolean = False
 
         If _antesFecharConcluido Then Exit Sub
@@ -351,7 +351,7 @@ Partial Public Class Tela_Funcionarios
 
         If Resultado Then
 
-            _antesFecharConcluido = True
+            _antesFecharConcluido = Not Resultado
 
         Else
 
@@ -361,7 +361,7 @@ Partial Public Class Tela_Funcionarios
 
             End If
 
-            _antesFecharConcluido = True
+            _antesFecharConcluido = Not Resultado
 
         End If
 
@@ -593,7 +593,7 @@ Partial Public Class Tela_Funcionarios
 
                 Else
 
-                    Grava_Log("Alterou um registro" & Complemento, Funcoes_Util_Dados.Tipo_Log.Insercao)
+                    Grava_Log("Alterou um registro" & Complemento, Funcoes_Util_Dados.Tipo_Log.Alteracao)
 
                     If Vendedor_Modificado Then Grava_Log("Alterou propriedade 'Vendedor'. Valor: " & IIf(Controlador.Linha.Vendedor, "Sim", "Não") & " - Código " & Controlador.Linha.Codigo, Funcoes_Util_Dados.Tipo_Log.Alteracao_Complemento)
                     If Tecnico_Modificado Then Grava_Log("Alterou propriedade 'Técnico'. Valor: " & IIf(Controlador.Linha.Tecnico, "Sim", "Não") & " - Código " & Controlador.Linha.Codigo, Funcoes_Util_Dados.Tipo_Log.Alteracao_Complemento)
