@@ -129,9 +129,9 @@ Public _
         Controlador.Detalhe_Cli_For.Valor_Detalhe = DirectCast(Entidade_Selecionada, S9_Classe_Dados.Cli_For).Nome
         Controlador.Detalhe_Cli_For.Desabilita_Buscas = False
 
-        ' Focus goes back to the branch field, or to B_Limpar when the branch field is disabled.
-        If Filial.IsEnabled Then
-            Filial.Focus()
+        ' Focus moves on to the account plan field, or to B_Limpar when that field is disabled.
+        If Plano_Contas3_Fornecedor.IsEnabled Then
+            Plano_Contas3_Fornecedor.Focus()
         Else
             B_Limpar.Focus()
         End If
