@@ -191,7 +191,7 @@ Public Class Tela_Imprime_Preco
             e.Ocorreu_Erro = False
 
             If Inserindo Then
-                Msg_Log = "Gravou impressão" & Controlador.Linha.Nome
+                Msg_Log = "Gravou impressão " & Controlador.Linha.Nome
 
                 Log.Escrever(S9_Classe_Dados.Util.Log.Enum.Modulo.Movimento, S9_Classe_Dados.Util.Log.Enum.Telas.Relatorio_Precos, S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Nenhuma, Msg_Log)
             Else
@@ -270,6 +270,9 @@ Public Class Tela_Imprime_Preco
                                                                           End Sub, False)
         Else
             UC_Geral.Ocorreu_Alteracao_Lista.IsChecked = False
+
+            Modulo_Animacoes.Ocultar_Tela(_Espera_Circular, 300, 0, True, Nothing, False)
+            Busca_Lateral.IsEnabled = True
 
             DChecker.Pausado = False
         End If
@@ -429,6 +432,7 @@ Public Class Tela_Imprime_Preco
             Exibir(Tela_Raiz, Tela_Em_Si, "Arquivo", "Arquivo gerado.",,,,, Tamanhos_Dialogo_Modal.PEQUENO)
 
         Catch ex As Exception
+            Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message,,,,, Tamanhos_Dialogo_Modal.PEQUENO)
         End Try
     End Sub
 
