@@ -126,7 +126,8 @@ Public Class BankEntrySearchControl
         RaiseEvent Concluiu_Pesquisa(Controlador.Confirmou)
         Limpa_Mensagens_Erro(Me)
         If _Fechar_Automatico Then
-            Ocultar_Tela(Sub() RaiseEvent Fechou_Tela())
+            Ocultar_Tela(Sub()
+                         End Sub)
         Else
             RaiseEvent Fechou_Tela()
         End If
