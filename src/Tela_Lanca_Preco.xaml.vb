@@ -152,7 +152,7 @@ Public Class Tela_Lanca_Preco
                 Valores.Add(New Funcoes_Util_Dados.Log_Detalhado.Classe_Detalhe_Valores_Comparar_Log() With {.Nome_Campo_Comparar = "Preco", .Nome_Campo_Apresentar = "Preço"})
                 Valores.Add(New Funcoes_Util_Dados.Log_Detalhado.Classe_Detalhe_Valores_Comparar_Log() With {.Nome_Campo_Comparar = "Inativo", .Nome_Campo_Apresentar = "Inativo"})
 
-                Log_Detalhado_Novo_Valor.Gravar_Log_Detalhado(Funcoes_Util_Dados.Modulo_Log.Logistica, Enumerador.Tela_Origem_Logs.Tela_Precos, Valores, " Registro " & _Controlador.Detalhe_Produto.Valor_Detalhe)
+                Log_Detalhado_Novo_Valor.Gravar_Log_Detalhado(Funcoes_Util_Dados.Modulo_Log.Logistica, Me.Tela_Enum, Valores, " Registro " & _Controlador.Detalhe_Produto.Valor_Detalhe)
 
             End If
 
@@ -501,7 +501,7 @@ Public Class Tela_Lanca_Preco
 
         ' Linha is read at call time, so the logged Ordem and Preco are the values after
         ' Gravar_Linha.
-        Funcoes_Util_Dados.Gravar_Log(Funcoes_Util_Dados.Modulo_Log.Logistica, Me.Tela_Enum, Tipo, Funcoes_Util_Dados.Nivel_Log.Informativo, Descricao, _Controlador.Linha.Ordem, _Controlador.Linha.Preco, "Ordem Tabela de Preço: " & _Controlador.Linha.Ordem_Prod_Serv, Ambiente.Filial_Atual.Instancia.Ordem, 0, False)
+        Funcoes_Util_Dados.Gravar_Log(Funcoes_Util_Dados.Modulo_Log.Logistica, Me.Tela_Enum, Tipo, Funcoes_Util_Dados.Nivel_Log.Informativo, Descricao, _Controlador.Linha.Ordem, _Controlador.Linha.Preco, "Ordem Tabela de Preço: " & _Controlador.Linha.Ordem_Tabela_Preco, Ambiente.Filial_Atual.Instancia.Ordem, 0, False)
 
     End Sub
 
