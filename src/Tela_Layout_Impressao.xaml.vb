@@ -1008,10 +1008,10 @@ Public Class PrintLayoutScreen
         Next
 
         For Each item As Layout_Impressao_Linhas_Variaveis In Controlador_Layout.Controlador_Linhas_Variaveis.Lista
-            ' Entries whose Linha is not below the checkbox count are ignored rather than indexed
-            ' out of range.
-            If Grid_Layout.Lista_Checkboxes.Count > item.Linha Then
-                Grid_Layout.Lista_Checkboxes.Item(item.Linha).IsChecked = True
+            ' Stored line numbers start at 1, as Lista_Linhas_Nao_Imprimir gives them; entries outside
+            ' the checkbox count are ignored rather than indexed out of range.
+            If item.Linha > 0 AndAlso Grid_Layout.Lista_Checkboxes.Count >= item.Linha Then
+                Grid_Layout.Lista_Checkboxes.Item(item.Linha - 1).IsChecked = True
             End If
         Next
 
