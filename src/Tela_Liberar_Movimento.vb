@@ -126,7 +126,7 @@ Public MustInherit Class Tela_Liberar_Movimento
 
 
         Dim Mensagem As String = ""
-        Dim Controle_Foco As Windows.Controls.Control = B_Liberar
+        Dim Controle_Foco As Windows.Controls.Control = B_Liberar_Venda
 
         Try
             Controlador.Senha_Funcionario = Senha.Password
