@@ -56,10 +56,9 @@ Public Class Tela_Link_Cliente
             Case Windows.Input.Key.Escape 'Se apertar ESC..
 
                 If B_Voltar.IsEnabled Then B_Voltar_Click(Nothing, Nothing)
+                e.Handled = True
 
             Case Else
-
-                e.Handled = True
 
         End Select
 
