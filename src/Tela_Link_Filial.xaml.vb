@@ -56,11 +56,12 @@ Public Class Tela_Link_Filial
     Private Sub Tela_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
 
 
-        ' Escape is not marked handled here, so it still bubbles to parent elements after closing.
+        ' Escape is marked handled after closing, so it does not bubble to parent elements.
         Select Case e.Key
             Case Key.Escape
                 If B_Voltar.IsEnabled Then
                     B_Voltar_Click(Nothing, Nothing)
+                    e.Handled = True
                 End If
             Case Else
                 e.Handled = False
