@@ -82,6 +82,10 @@ Public Class Tela_Link_Caixa
 
     Public Event Fechou_Tela()
 
+    Private Sub Sub_Tela_Fechou() Handles _Tela_Funcionario.Fechou_Tela, _Tela_Filial.Fechou_Tela
+        B_Voltar.Focus()
+    End Sub
+
     Private Sub Tela_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         ' Only Escape is consumed; every other key is released again below.
         e.Handled = True

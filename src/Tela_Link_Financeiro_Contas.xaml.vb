@@ -150,6 +150,7 @@ Partial Public Class Tela_Link_Financeiro_Contas
 
     Private Sub Sub_Tela_Fechou() Handles _Tela_Cliente.Fechou_Tela,
                                           _Tela_Filial.Fechou_Tela,
+                                          _Tela_Funcionario.Fechou_Tela,
                                           _Tela_Link.Fechou_Tela
 
         B_Voltar.Focus()

@@ -100,6 +100,12 @@ Public Class Tela_Link_Vale_Funcionarios
 
     End Sub
 
+    Private Sub Sub_Tela_Fechou() Handles _Tela_Funcionario.Fechou_Tela
+
+        B_Voltar.Focus()
+
+    End Sub
+
     Private Sub Tela_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
 
         ' Only Escape is consumed; every other key is released in Case Else and keeps bubbling.
