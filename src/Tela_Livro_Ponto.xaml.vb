@@ -25,6 +25,8 @@ Public Class Tela_Livro_Ponto
     Private _Controlador_Lancar As Classe_Livro_Ponto
     Private _Controlador_Alterar As Classe_Livro_Ponto
     Private WithEvents _Temporizador As System.Windows.Threading.DispatcherTimer
+    Private _Cronometro As New System.Diagnostics.Stopwatch
+    Private _Ultimo_Decorrido As TimeSpan = TimeSpan.Zero
     Private _UC_Lancar As UC_Livro_Ponto_Lancar
     Private _UC_Alterar As UC_Livro_Ponto_Alterar
     Private _Menu_Pai As JaltaRioControls.JaltaRioMenu_Principal
@@ -129,6 +131,7 @@ Public Class Tela_Livro_Ponto
         _Temporizador.Interval = New TimeSpan(0, 0, 1)
         ' Runs from construction until Depois_Fechar stops it.
         _Temporizador.Start()
+        _Cronometro.Start()
 
     End Sub
 
@@ -138,10 +141,12 @@ Public Class Tela_Livro_Ponto
 
     Private Sub Temporizador_Tick(sender As Object, e As EventArgs) Handles _Temporizador.Tick
 
-        ' Time is counted forward from Data_Hora one tick at a time rather than reread from the
-        ' system clock. Data_Hora must already hold a value, since .Value is read. For example,
-        ' 08:59:59 becomes 09:00:00.
-        _Controlador_Lancar.Data_Hora = Controlador_Lancar.Data_Hora.Value.AddSeconds(1)
+        ' Time is counted forward from Data_Hora by the time measured since the previous tick
+        ' rather than reread from the system clock. Data_Hora must already hold a value, since
+        ' .Value is read. For example, 08:59:59 becomes 09:00:00 one second later.
+        Dim _Decorrido As TimeSpan = _Cronometro.Elapsed
+        _Controlador_Lancar.Data_Hora = Controlador_Lancar.Data_Hora.Value.Add(_Decorrido - _Ultimo_Decorrido)
+        _Ultimo_Decorrido = _Decorrido
         _Controlador_Lancar.Horario = _Controlador_Lancar.Data_Hora.Value.ToString("HH:mm:ss")
 
     End Sub
