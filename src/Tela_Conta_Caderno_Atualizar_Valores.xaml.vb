@@ -353,8 +353,8 @@ Public Class Tela_Conta_Caderno_Atualizar_Valores
 
             ' For example, with a padding of 10 on every side, the height is 412 and the width
             ' 528.
-            Dim AlturaPadrao As Decimal = CType(392 + (Pesquisa_Tela_Busca.Padding.Right + Pesquisa_Tela_Busca.Padding.Left), Decimal)
-            Dim LarguraPadrao As Decimal = CType(508 + (Pesquisa_Tela_Busca.Padding.Top + Pesquisa_Tela_Busca.Padding.Bottom), Decimal)
+            Dim AlturaPadrao As Decimal = CType(392 + (Pesquisa_Tela_Busca.Padding.Top + Pesquisa_Tela_Busca.Padding.Bottom), Decimal)
+            Dim LarguraPadrao As Decimal = CType(508 + (Pesquisa_Tela_Busca.Padding.Right + Pesquisa_Tela_Busca.Padding.Left), Decimal)
 
             AddHandler Pesquisa_Tela_Busca.Loaded, Sub()
                                                        Modulo_Animacoes.Animar_Altura(ElementoFilial,

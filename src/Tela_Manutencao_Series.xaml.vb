@@ -228,8 +228,8 @@ Public Class Tela_Manutencao_Series
             Dim Elemento As FrameworkElement = Me
             ' The target size is a fixed base plus the search dialog's padding. For example, a
             ' padding of 8 on every side gives 392 + 16 = 408 high and 508 + 16 = 524 wide.
-            Dim Altura As Decimal = CDec(392 + (Tela.Padding.Right + Tela.Padding.Left))
-            Dim Largura As Decimal = CDec(508 + (Tela.Padding.Top + Tela.Padding.Bottom))
+            Dim Altura As Decimal = CDec(392 + (Tela.Padding.Top + Tela.Padding.Bottom))
+            Dim Largura As Decimal = CDec(508 + (Tela.Padding.Right + Tela.Padding.Left))
 
             AddHandler Tela.Unloaded, Sub()
                                           Animar_Altura(Elemento, CInt(Elemento.ActualHeight), CInt(Tela_Raiz.MinHeight), Nothing, 100, 0,

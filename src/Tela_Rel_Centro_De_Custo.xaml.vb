@@ -44,8 +44,8 @@ Public Class Tela_Rel_Centro_De_Custo
             Dim Elemento As FrameworkElement = Me
             ' This is the panel's padding added to fixed sizes. With a Padding of 10 on every
             ' side, AlturaFinal is 412 and LarguraFinal is 528.
-            Dim AlturaFinal As Decimal = 392 + (Tela.Padding.Right + Tela.Padding.Left)
-            Dim LarguraFinal As Decimal = 508 + (Tela.Padding.Top + Tela.Padding.Bottom)
+            Dim AlturaFinal As Decimal = 392 + (Tela.Padding.Top + Tela.Padding.Bottom)
+            Dim LarguraFinal As Decimal = 508 + (Tela.Padding.Right + Tela.Padding.Left)
 
             ' When the search panel closes, the screen animates back to Tela_Raiz.MinHeight and
             ' MinWidth. The completion callbacks then fix the final Height and Width.
@@ -102,8 +102,8 @@ Public Class Tela_Rel_Centro_De_Custo
         If Not Tela Is Nothing Then
             Dim Janela As Window = Janela_Responsavel
             Dim Elemento As FrameworkElement = Me
-            Dim AlturaFinal As Decimal = 392 + (Tela.Padding.Right + Tela.Padding.Left)
-            Dim LarguraFinal As Decimal = 508 + (Tela.Padding.Top + Tela.Padding.Bottom)
+            Dim AlturaFinal As Decimal = 392 + (Tela.Padding.Top + Tela.Padding.Bottom)
+            Dim LarguraFinal As Decimal = 508 + (Tela.Padding.Right + Tela.Padding.Left)
 
             AddHandler Tela.Unloaded,
          Sub()
@@ -154,8 +154,8 @@ Public Class Tela_Rel_Centro_De_Custo
         If Not Tela Is Nothing Then
             Dim Janela As Window = Janela_Responsavel
             Dim Elemento As FrameworkElement = Me
-            Dim AlturaFinal As Decimal = 392 + (Tela.Padding.Right + Tela.Padding.Left)
-            Dim LarguraFinal As Decimal = 508 + (Tela.Padding.Top + Tela.Padding.Bottom)
+            Dim AlturaFinal As Decimal = 392 + (Tela.Padding.Top + Tela.Padding.Bottom)
+            Dim LarguraFinal As Decimal = 508 + (Tela.Padding.Right + Tela.Padding.Left)
 
             AddHandler Tela.Unloaded,
          Sub()

@@ -277,8 +277,8 @@ Handles Text_Tipo.Clicou_Lupa
             Dim ElementoAnimado As FrameworkElement = Me
             ' The final size is a fixed 392 by 508 plus the panel padding. For example, with a
             ' padding of 30 on every side, this gives 452 and 568.
-            Dim AlturaFinal As Decimal = 392 + (Tela_Resultado_Busca.Padding.Right + Tela_Resultado_Busca.Padding.Left)
-            Dim LarguraFinal As Decimal = 508 + (Tela_Resultado_Busca.Padding.Top + Tela_Resultado_Busca.Padding.Bottom)
+            Dim AlturaFinal As Decimal = 392 + (Tela_Resultado_Busca.Padding.Top + Tela_Resultado_Busca.Padding.Bottom)
+            Dim LarguraFinal As Decimal = 508 + (Tela_Resultado_Busca.Padding.Right + Tela_Resultado_Busca.Padding.Left)
 
             ' Unloading of the panel's header buttons is taken as the signal that the panel
             ' closed, and the screen shrinks back to Tela_Raiz's minimum size. A new panel, with

@@ -331,8 +331,8 @@ Public Class Tela_Rel_Comissoes_Por_Lucro
 
             ' PosicaoEsquerda becomes the screen height and LarguraDestino the width; with a
             ' padding of 10 on every side they come to 392 + 20 = 412 and 508 + 20 = 528.
-            Dim PosicaoEsquerda As Decimal = 392 + (Tela.Padding.Right + Tela.Padding.Left)
-            Dim LarguraDestino As Decimal = 508 + (Tela.Padding.Top + Tela.Padding.Bottom)
+            Dim PosicaoEsquerda As Decimal = 392 + (Tela.Padding.Top + Tela.Padding.Bottom)
+            Dim LarguraDestino As Decimal = 508 + (Tela.Padding.Right + Tela.Padding.Left)
 
             ' When the branch search leaves the tree, the screen shrinks back to Tela_Raiz's
             ' minimum size.

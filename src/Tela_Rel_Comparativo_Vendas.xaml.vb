@@ -163,9 +163,9 @@ Partial Public Class Tela_Rel_Comparativo_Vendas
 
             Dim _target As FrameworkElement = Me
 
-            Dim _targetHeight As Decimal = 350 + (Tela_Busca_Filiais.Padding.Right + Tela_Busca_Filiais.Padding.Left)
+            Dim _targetHeight As Decimal = 350 + (Tela_Busca_Filiais.Padding.Top + Tela_Busca_Filiais.Padding.Bottom)
 
-            Dim _targetWidth As Decimal = 500 + (Tela_Busca_Filiais.Padding.Top + Tela_Busca_Filiais.Padding.Bottom)
+            Dim _targetWidth As Decimal = 500 + (Tela_Busca_Filiais.Padding.Right + Tela_Busca_Filiais.Padding.Left)
 
             ' Tratamento para quando a janela .net for fechada, pelo ALT+F4.
             AddHandler Tela_Busca_Filiais.Unloaded, Sub()

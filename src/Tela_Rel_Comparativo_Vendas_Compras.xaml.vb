@@ -254,8 +254,8 @@ Partial Public Class AsyncScreenHost
         If Tela IsNot Nothing Then
             Dim Janela As Window = Janela_Responsavel
             Dim Tela_Atual As FrameworkElement = Me
-            Dim Altura_Alvo As Decimal = 300 + (Tela.Padding.Right + Tela.Padding.Left)
-            Dim Largura_Alvo As Decimal = 520 + (Tela.Padding.Top + Tela.Padding.Bottom)
+            Dim Altura_Alvo As Decimal = 300 + (Tela.Padding.Top + Tela.Padding.Bottom)
+            Dim Largura_Alvo As Decimal = 520 + (Tela.Padding.Right + Tela.Padding.Left)
             ' When the search closes, the host shrinks back to Tela_Raiz's minimum size.
             AddHandler Tela.Unloaded, Sub()
                                           Animar_Altura(Tela_Atual, Tela_Atual.ActualHeight, Tela_Raiz.MinHeight, Nothing, 100, 0, Sub() Tela_Atual.Height = Tela_Raiz.MinHeight, True)

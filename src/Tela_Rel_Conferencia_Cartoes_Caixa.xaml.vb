@@ -73,10 +73,10 @@ Partial Public Class Tela_Rel_Conferencia_Cartoes_Caixa : Inherits JaltaRioTela_
             Dim Target As FrameworkElement = Me
 
             ' With a padding of 10 on every side this gives 392 + 20 = 412.
-            Dim TargetHeight As Decimal = CDec(392 + (_Busca_Basico_Filiais.Padding.Right + _Busca_Basico_Filiais.Padding.Left)) 'Coloque a altura que deseja que apareça primeiro
+            Dim TargetHeight As Decimal = CDec(392 + (_Busca_Basico_Filiais.Padding.Top + _Busca_Basico_Filiais.Padding.Bottom)) 'Coloque a altura que deseja que apareça primeiro
 
             ' With a padding of 10 on every side this gives 508 + 20 = 528.
-            Dim TargetWidth As Decimal = CDec(508 + (_Busca_Basico_Filiais.Padding.Top + _Busca_Basico_Filiais.Padding.Bottom)) 'Coloque a Largura que deseja que apareça primeiro
+            Dim TargetWidth As Decimal = CDec(508 + (_Busca_Basico_Filiais.Padding.Right + _Busca_Basico_Filiais.Padding.Left)) 'Coloque a Largura que deseja que apareça primeiro
 
 
             ' When the lookup panel closes, the screen animates back to Tela_Raiz's minimum
@@ -185,10 +185,10 @@ Partial Public Class Tela_Rel_Conferencia_Cartoes_Caixa : Inherits JaltaRioTela_
             Dim Target As FrameworkElement = Me
 
             ' With a padding of 10 on every side this gives 392 + 20 = 412.
-            Dim TargetHeight As Decimal = CDec(392 + (_Busca_Basico_Caixas.Padding.Right + _Busca_Basico_Caixas.Padding.Left)) 'Coloque a altura que deseja que apareça primeiro
+            Dim TargetHeight As Decimal = CDec(392 + (_Busca_Basico_Caixas.Padding.Top + _Busca_Basico_Caixas.Padding.Bottom)) 'Coloque a altura que deseja que apareça primeiro
 
             ' With a padding of 10 on every side this gives 508 + 20 = 528.
-            Dim TargetWidth As Decimal = CDec(508 + (_Busca_Basico_Caixas.Padding.Top + _Busca_Basico_Caixas.Padding.Bottom)) 'Coloque a Largura que deseja que apareça primeiro
+            Dim TargetWidth As Decimal = CDec(508 + (_Busca_Basico_Caixas.Padding.Right + _Busca_Basico_Caixas.Padding.Left)) 'Coloque a Largura que deseja que apareça primeiro
 
 
             ' On close, shrink back to Tela_Raiz's minimum size and pin it there once the

@@ -164,11 +164,11 @@ Public Class Tela_Rel_Contas_Receber_Cheques_Emissao
         If Filial_Busca_Basico IsNot Nothing Then
             Dim OwnerWindow As Window = Janela_Responsavel
             Dim Target As FrameworkElement = Me
-            ' Height adds the left and right padding and width adds the top and bottom. With a
-            ' Padding of (150, 50, 150, 50) this gives height 192 + 300 = 492 and width 508 + 100
-            ' = 608.
-            Dim TargetHeight As Decimal = 192 + (Filial_Busca_Basico.Padding.Right + Filial_Busca_Basico.Padding.Left)
-            Dim TargetWidth As Decimal = 508 + (Filial_Busca_Basico.Padding.Top + Filial_Busca_Basico.Padding.Bottom)
+            ' Height adds the top and bottom padding and width adds the left and right. With a
+            ' Padding of (150, 50, 150, 50) this gives height 192 + 100 = 292 and width 508 + 300
+            ' = 808.
+            Dim TargetHeight As Decimal = 192 + (Filial_Busca_Basico.Padding.Top + Filial_Busca_Basico.Padding.Bottom)
+            Dim TargetWidth As Decimal = 508 + (Filial_Busca_Basico.Padding.Right + Filial_Busca_Basico.Padding.Left)
             ' These handlers are attached to the panel found on this click. Unloading shrinks the
             ' screen back to the minimum size of Tela_Raiz.
             AddHandler Filial_Busca_Basico.Unloaded, Sub()
@@ -217,8 +217,8 @@ Public Class Tela_Rel_Contas_Receber_Cheques_Emissao
         If Caixa_Busca_Basico IsNot Nothing Then
             Dim OwnerWindow As Window = Janela_Responsavel
             Dim Target As FrameworkElement = Me
-            Dim TargetHeight As Decimal = 192 + (Caixa_Busca_Basico.Padding.Right + Caixa_Busca_Basico.Padding.Left)
-            Dim TargetWidth As Decimal = 508 + (Caixa_Busca_Basico.Padding.Top + Caixa_Busca_Basico.Padding.Bottom)
+            Dim TargetHeight As Decimal = 192 + (Caixa_Busca_Basico.Padding.Top + Caixa_Busca_Basico.Padding.Bottom)
+            Dim TargetWidth As Decimal = 508 + (Caixa_Busca_Basico.Padding.Right + Caixa_Busca_Basico.Padding.Left)
             AddHandler Caixa_Busca_Basico.Unloaded, Sub()
                                                         Animar_Altura(Target, Target.ActualHeight, Tela_Raiz.MinHeight, Nothing, 100, 0, Sub() Target.Height = Tela_Raiz.MinHeight, True)
                                                         Animar_Largura(Target, Target.ActualWidth, Tela_Raiz.MinWidth, Nothing, 100, 0, Sub() Target.Width = Tela_Raiz.MinWidth, True)

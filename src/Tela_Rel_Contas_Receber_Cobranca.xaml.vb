@@ -54,8 +54,8 @@ Partial Public Class Tela_Rel_Contas_Receber_Cobranca
                 Dim Target As FrameworkElement = Me
                 ' The panel's padding is added to the fixed size. For example, 20 on each side
                 ' gives 392 + 40 = 432.
-                Dim TargetWidth = CDec(392 + (.Padding.Right + .Padding.Left))
-                Dim TargetHeight = CDec(508 + (.Padding.Top + .Padding.Bottom))
+                Dim TargetWidth = CDec(392 + (.Padding.Top + .Padding.Bottom))
+                Dim TargetHeight = CDec(508 + (.Padding.Right + .Padding.Left))
 
                 AddHandler _Janela.Unloaded, Sub()
                                                  Modulo_Animacoes.Animar_Altura(Target, CInt(Target.ActualHeight), CInt(Tela_Raiz.MinHeight), Nothing, 100, 0, Sub() Target.Height = Tela_Raiz.MinHeight, True)

@@ -76,11 +76,11 @@ Public Class Tela_Rel_Contas_Receber_Devolvidos_Receber : Inherits JaltaRioTela_
         If Busca IsNot Nothing Then
             Dim HostWindow As Window = Janela_Responsavel
             Dim ResizeTarget As FrameworkElement = Me
-            ' The height adds the horizontal padding and the width adds the vertical padding. With
-            ' a Padding of Left 10, Top 40, Right 10, Bottom 40, height is 392 + 20 = 412 and
-            ' width is 508 + 80 = 588.
-            Dim TargetHeight As Decimal = CDec(392 + (Busca.Padding.Right + Busca.Padding.Left))
-            Dim TargetWidth As Decimal = CDec(508 + (Busca.Padding.Top + Busca.Padding.Bottom))
+            ' The height adds the vertical padding and the width adds the horizontal padding. With
+            ' a Padding of Left 10, Top 40, Right 10, Bottom 40, height is 392 + 80 = 472 and
+            ' width is 508 + 20 = 528.
+            Dim TargetHeight As Decimal = CDec(392 + (Busca.Padding.Top + Busca.Padding.Bottom))
+            Dim TargetWidth As Decimal = CDec(508 + (Busca.Padding.Right + Busca.Padding.Left))
 
             ' When the panel is removed, the screen shrinks back to Tela_Raiz's minimum size.
             AddHandler Busca.Unloaded, Sub()
@@ -203,8 +203,8 @@ Public Class Tela_Rel_Contas_Receber_Devolvidos_Receber : Inherits JaltaRioTela_
         If Busca IsNot Nothing Then
             Dim HostWindow As Window = Janela_Responsavel
             Dim ResizeTarget As FrameworkElement = Me
-            Dim TargetHeight As Decimal = CDec(392 + (Busca.Padding.Right + Busca.Padding.Left))
-            Dim TargetWidth As Decimal = CDec(508 + (Busca.Padding.Top + Busca.Padding.Bottom))
+            Dim TargetHeight As Decimal = CDec(392 + (Busca.Padding.Top + Busca.Padding.Bottom))
+            Dim TargetWidth As Decimal = CDec(508 + (Busca.Padding.Right + Busca.Padding.Left))
 
             AddHandler Busca.Unloaded, Sub()
                                            Modulo_Animacoes.Animar_Altura(ResizeTarget, CInt(ResizeTarget.ActualHeight), CInt(Tela_Raiz.MinHeight), Nothing, 100, 0, Sub() ResizeTarget.Height = Tela_Raiz.MinHeight, True)

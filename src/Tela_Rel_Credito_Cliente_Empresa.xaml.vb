@@ -39,8 +39,8 @@ Public Class Tela_Rel_Credito_Cliente_Empresa
 
             ' The fixed size is widened by the search screen's own padding. With 10 on each side
             ' this gives 440.
-            Dim Busca_Basico_Filiais_Largura As Decimal = 420 + (Busca_Basico_Filiais.Padding.Right + Busca_Basico_Filiais.Padding.Left)
-            Dim Busca_Basico_Filiais_Altura As Decimal = 480 + (Busca_Basico_Filiais.Padding.Top + Busca_Basico_Filiais.Padding.Bottom)
+            Dim Busca_Basico_Filiais_Largura As Decimal = 420 + (Busca_Basico_Filiais.Padding.Top + Busca_Basico_Filiais.Padding.Bottom)
+            Dim Busca_Basico_Filiais_Altura As Decimal = 480 + (Busca_Basico_Filiais.Padding.Right + Busca_Basico_Filiais.Padding.Left)
 
             ' When the search screen is removed, this screen goes back to Tela_Raiz's minimum
             ' size.

@@ -75,8 +75,8 @@ Public Class Tela_Rel_Distribuicao
          Dim Tela As FrameworkElement = Me
          ' The target size is a fixed base plus the panel padding. A padding of 10 on every side
          ' gives 420 high and 528 wide.
-         Dim AlturaAlvo As Decimal = CDec(400 + (Tela_Busca.Padding.Right + Tela_Busca.Padding.Left))
-         Dim LarguraAlvo As Decimal = CDec(508 + (Tela_Busca.Padding.Top + Tela_Busca.Padding.Bottom))
+         Dim AlturaAlvo As Decimal = CDec(400 + (Tela_Busca.Padding.Top + Tela_Busca.Padding.Bottom))
+         Dim LarguraAlvo As Decimal = CDec(508 + (Tela_Busca.Padding.Right + Tela_Busca.Padding.Left))
 
          ' The handlers are attached after Selecionar. The Loaded one grows the screen to the
          ' target size, and the Unloaded one shrinks it back to the minimum size of Tela_Raiz.

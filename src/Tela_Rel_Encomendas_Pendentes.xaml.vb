@@ -77,10 +77,10 @@ Public Class Tela_Rel_Encomendas_Pendentes
             Dim _Janela = Janela_Responsavel
 
             ' With a padding of 10 on every side, the height becomes 370 + 20 = 390.
-            Dim _Altura_Busca As Decimal = CDec(370 + (_Busca.Padding.Right + _Busca.Padding.Left))
+            Dim _Altura_Busca As Decimal = CDec(370 + (_Busca.Padding.Top + _Busca.Padding.Bottom))
 
             ' With the same padding, the width becomes 430 + 20 = 450.
-            Dim _Largura_Busca As Decimal = CDec(430 + (_Busca.Padding.Top + _Busca.Padding.Bottom))
+            Dim _Largura_Busca As Decimal = CDec(430 + (_Busca.Padding.Right + _Busca.Padding.Left))
 
             With _Busca
 

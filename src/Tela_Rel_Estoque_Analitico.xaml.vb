@@ -187,8 +187,8 @@ Partial Public Class Tela_Rel_Estoque_Analitico : Inherits JaltaRioTela_Acoplave
 
             ' Padding is added to fixed sizes. For example, a padding of 10 on every side
             ' gives 392 + 20 = 412 and 508 + 20 = 528.
-            Dim Altura As Decimal = CDec(392 + (_Pesquisa_Filiais.Padding.Right + _Pesquisa_Filiais.Padding.Left))
-            Dim Largura As Decimal = CDec(508 + (_Pesquisa_Filiais.Padding.Top + _Pesquisa_Filiais.Padding.Bottom))
+            Dim Altura As Decimal = CDec(392 + (_Pesquisa_Filiais.Padding.Top + _Pesquisa_Filiais.Padding.Bottom))
+            Dim Largura As Decimal = CDec(508 + (_Pesquisa_Filiais.Padding.Right + _Pesquisa_Filiais.Padding.Left))
 
             ' Loaded grows the screen to fit the panel, and Unloaded shrinks it back to
             ' Tela_Raiz's minimum size.

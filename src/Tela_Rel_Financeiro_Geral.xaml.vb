@@ -148,8 +148,8 @@ Partial Public Class Tela_Rel_Financeiro_Geral
             Dim Elemento As FrameworkElement = Me
             ' Target size while the popup is open: a fixed base plus the popup padding, e.g. 392 +
             ' 10 + 10 = 412.
-            Dim Altura As Decimal = CDec(392 + (Tela_Acoplavel.Padding.Right + Tela_Acoplavel.Padding.Left))
-            Dim Largura As Decimal = CDec(508 + (Tela_Acoplavel.Padding.Top + Tela_Acoplavel.Padding.Bottom))
+            Dim Altura As Decimal = CDec(392 + (Tela_Acoplavel.Padding.Top + Tela_Acoplavel.Padding.Bottom))
+            Dim Largura As Decimal = CDec(508 + (Tela_Acoplavel.Padding.Right + Tela_Acoplavel.Padding.Left))
 
             ' When the popup unloads, the screen shrinks back to the Tela_Raiz minimums (350 high,
             ' 900 wide). The callbacks set the final size exactly.

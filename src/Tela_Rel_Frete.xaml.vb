@@ -72,8 +72,8 @@ Public Class Tela_Rel_Frete
             Dim TargetHeight, TargetWidth As Decimal
             ' Target size is the fixed base plus the lookup's padding. With padding of 30 on every
             ' side, 392 becomes 452 and 508 becomes 568.
-            TargetHeight = 392 + (resultado.Padding.Right + resultado.Padding.Left)
-            TargetWidth = 508 + (resultado.Padding.Top + resultado.Padding.Bottom)
+            TargetHeight = 392 + (resultado.Padding.Top + resultado.Padding.Bottom)
+            TargetWidth = 508 + (resultado.Padding.Right + resultado.Padding.Left)
 
             ' When the lookup closes, the screen animates back to Tela_Raiz's minimum size.
             AddHandler resultado.Unloaded, Sub()

@@ -212,8 +212,8 @@ Public Class Tela_Rel_Limite_Credito
 
             ' The target size is a fixed base plus the panel's padding. For example, with 15
             ' on every side it is 422 high and 538 wide.
-            Dim AlturaInicial As Decimal = 392 + (Tela.Padding.Right + Tela.Padding.Left)
-            Dim LarguraInicial As Decimal = 508 + (Tela.Padding.Top + Tela.Padding.Bottom)
+            Dim AlturaInicial As Decimal = 392 + (Tela.Padding.Top + Tela.Padding.Bottom)
+            Dim LarguraInicial As Decimal = 508 + (Tela.Padding.Right + Tela.Padding.Left)
 
             ' Each call adds new Loaded and Unloaded handlers to the panel it finds. Each
             ' handler waits 100 before animating.

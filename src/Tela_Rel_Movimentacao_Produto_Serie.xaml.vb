@@ -247,9 +247,9 @@ Public Class Tela_Rel_Movimentacao_Produto_Serie
 
         ' With a Padding of 10 on every side this gives 392 + 20 = 412 for the height and 508 + 20
         ' = 528 for the width.
-        Dim Altura_Minima As Decimal = 392 + (Tela_Aberta.Padding.Right + Tela_Aberta.Padding.Left)
+        Dim Altura_Minima As Decimal = 392 + (Tela_Aberta.Padding.Top + Tela_Aberta.Padding.Bottom)
 
-        Dim Largura_Minima As Decimal = 508 + (Tela_Aberta.Padding.Top + Tela_Aberta.Padding.Bottom)
+        Dim Largura_Minima As Decimal = 508 + (Tela_Aberta.Padding.Right + Tela_Aberta.Padding.Left)
 
 
         ' When the branch search closes, the screen animates back to Tela_Raiz's minimum height

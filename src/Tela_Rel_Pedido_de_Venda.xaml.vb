@@ -90,8 +90,8 @@ Partial Public Class Tela_Rel_Pedido_de_Venda
 
       ' Target size is the fixed base plus the panel's padding. With 10 on every side, Altura is
       ' 392 + 20 = 412 and Largura is 508 + 20 = 528.
-      Dim Altura As Decimal = CDec(392 + (Tela_Busca.Padding.Right + Tela_Busca.Padding.Left))
-      Dim Largura As Decimal = CDec(508 + (Tela_Busca.Padding.Top + Tela_Busca.Padding.Bottom))
+      Dim Altura As Decimal = CDec(392 + (Tela_Busca.Padding.Top + Tela_Busca.Padding.Bottom))
+      Dim Largura As Decimal = CDec(508 + (Tela_Busca.Padding.Right + Tela_Busca.Padding.Left))
 
       ' Closing the panel shrinks the screen back to the root's minimum size. The callback then
       ' pins the final value once the 100 ms animation ends.

@@ -265,10 +265,10 @@ Public Class Tela_Rel_Pedidos
 
             Dim HostWindow = Janela_Responsavel
             Dim HostElement As FrameworkElement = Me
-            ' Example: with padding Left 10 and Right 10, TargetHeight = 392 + 20 = 412. With Top
-            ' 40 and Bottom 10, TargetWidth = 508 + 50 = 558.
-            Dim TargetHeight As Decimal = 392 + (Tela_Filial_Busca.Padding.Right + Tela_Filial_Busca.Padding.Left)
-            Dim TargetWidth As Decimal = 508 + (Tela_Filial_Busca.Padding.Top + Tela_Filial_Busca.Padding.Bottom)
+            ' Example: with padding Top 10 and Bottom 10, TargetHeight = 392 + 20 = 412. With Left
+            ' 40 and Right 10, TargetWidth = 508 + 50 = 558.
+            Dim TargetHeight As Decimal = 392 + (Tela_Filial_Busca.Padding.Top + Tela_Filial_Busca.Padding.Bottom)
+            Dim TargetWidth As Decimal = 508 + (Tela_Filial_Busca.Padding.Right + Tela_Filial_Busca.Padding.Left)
 
 
             ' When the panel unloads, the host shrinks back to the minimum size of Tela_Raiz.

@@ -174,8 +174,8 @@ Public Class Tela_Rel_Resumo_Contas_Pagar_Receber
             Dim parent_Correto As FrameworkElement = Me
 
             ' Example: with a padding of 10 on every side, this gives 392 + 20 = 412.
-            Dim altura_Final As Decimal = 392.0F + (tela_Filiais.Padding.Right + tela_Filiais.Padding.Left)
-            Dim largura_Final As Decimal = 508.0F + (tela_Filiais.Padding.Top + tela_Filiais.Padding.Bottom)
+            Dim altura_Final As Decimal = 392.0F + (tela_Filiais.Padding.Top + tela_Filiais.Padding.Bottom)
+            Dim largura_Final As Decimal = 508.0F + (tela_Filiais.Padding.Right + tela_Filiais.Padding.Left)
 
             ' When the search closes, the screen shrinks back to Tela_Raiz's minimum size.
             AddHandler tela_Filiais.Unloaded, Sub()

@@ -72,8 +72,8 @@ Public Class Tela_Rel_Saldo_Caixas
 
             Dim ParentWindow As Window = Janela_Responsavel
             Dim TargetElement As FrameworkElement = Me
-            Dim ExpandedHeight As Decimal = CDec(392 + (Tela.Padding.Right + Tela.Padding.Left))
-            Dim ExpandedWidth As Decimal = CDec(508 + (Tela.Padding.Top + Tela.Padding.Bottom))
+            Dim ExpandedHeight As Decimal = CDec(392 + (Tela.Padding.Top + Tela.Padding.Bottom))
+            Dim ExpandedWidth As Decimal = CDec(508 + (Tela.Padding.Right + Tela.Padding.Left))
 
             ' When the search screen closes, this screen shrinks back to the minimum size of
             ' Tela_Raiz. The completion callbacks set the final size so it does not depend on

@@ -61,8 +61,8 @@ Public Class Tela_Rel_Saldos_Credito
             Dim Target As FrameworkElement = Me
             ' The padding is added to the base size. For example, 10 on each side gives a height
             ' of 370 + 20 = 390.
-            Dim TargetHeight As Decimal = CDec(370 + (Tela_Pesquisa.Padding.Right + Tela_Pesquisa.Padding.Left))
-            Dim TargetWidth As Decimal = CDec(430 + (Tela_Pesquisa.Padding.Top + Tela_Pesquisa.Padding.Bottom))
+            Dim TargetHeight As Decimal = CDec(370 + (Tela_Pesquisa.Padding.Top + Tela_Pesquisa.Padding.Bottom))
+            Dim TargetWidth As Decimal = CDec(430 + (Tela_Pesquisa.Padding.Right + Tela_Pesquisa.Padding.Left))
 
             ' When the panel closes, the screen shrinks back to the root grid's minimum size.
             AddHandler Tela_Pesquisa.Unloaded, Sub()

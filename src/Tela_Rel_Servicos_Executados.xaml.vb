@@ -403,8 +403,8 @@ Partial Public Class Tela_Rel_Servicos_Executados
         Dim Element As FrameworkElement = Me
         ' These targets add the popup's padding to a fixed base. For example, with a uniform
         ' padding of 10, Altura = 392 + 20 = 412 and Largura = 508 + 20 = 528.
-        Dim Altura As Decimal = CDec(392 + (Tela_Busca_Filiais.Padding.Right + Tela_Busca_Filiais.Padding.Left))
-        Dim Largura As Decimal = CDec(508 + (Tela_Busca_Filiais.Padding.Top + Tela_Busca_Filiais.Padding.Bottom))
+        Dim Altura As Decimal = CDec(392 + (Tela_Busca_Filiais.Padding.Top + Tela_Busca_Filiais.Padding.Bottom))
+        Dim Largura As Decimal = CDec(508 + (Tela_Busca_Filiais.Padding.Right + Tela_Busca_Filiais.Padding.Left))
 
         ' The handlers are attached to the instance found on this click. Unloading it returns the
         ' screen to Tela_Raiz's minimum size.

@@ -175,8 +175,8 @@ Public Class Tela_Rel_Trocas
             Dim ElementoBusca As FrameworkElement = Me
             ' Fixed size plus padding. With 10 on every side, height is 392 + 20 = 412 and width
             ' is 508 + 20 = 528.
-            Dim AlturaDestinoBusca As Decimal = CDec(392 + (tela.Padding.Right + tela.Padding.Left))
-            Dim Tamanho_Largura As Decimal = CDec(508 + (tela.Padding.Top + tela.Padding.Bottom))
+            Dim AlturaDestinoBusca As Decimal = CDec(392 + (tela.Padding.Top + tela.Padding.Bottom))
+            Dim Tamanho_Largura As Decimal = CDec(508 + (tela.Padding.Right + tela.Padding.Left))
             ' When the branch panel unloads, the screen shrinks back to Tela_Raiz minimum size.
             AddHandler tela.Unloaded, Sub()
                                           Animar_Altura(ElementoBusca, CInt(ElementoBusca.ActualHeight), CInt(Tela_Raiz.MinHeight), Nothing, 100, 0,

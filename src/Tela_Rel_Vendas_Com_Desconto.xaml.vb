@@ -78,8 +78,8 @@ Partial Public Class Tela_Rel_Vendas_Com_Desconto : Inherits JaltaRioTela_Acopla
             ' The owning window is read once here, so both completion callbacks resize the same
             ' window even if it changes during the animation.
             Dim OwnerWindow = Janela_Responsavel
-            Dim TargetHeight As Decimal = 532 + (_Pesquisa_Vendedor.Padding.Right + _Pesquisa_Vendedor.Padding.Left)
-            Dim TargetWidth As Decimal = 908 + (_Pesquisa_Vendedor.Padding.Top + _Pesquisa_Vendedor.Padding.Bottom)
+            Dim TargetHeight As Decimal = 532 + (_Pesquisa_Vendedor.Padding.Top + _Pesquisa_Vendedor.Padding.Bottom)
+            Dim TargetWidth As Decimal = 908 + (_Pesquisa_Vendedor.Padding.Right + _Pesquisa_Vendedor.Padding.Left)
             Animar_Altura(Me, CInt(Me.ActualHeight), Convert.ToInt32(TargetHeight), , 100, , Sub()
                                                                                           Me.Height = CDbl(TargetHeight)
                                                                                           If TypeOf OwnerWindow Is JaltaRioJanela_Host Then OwnerWindow.Width = CDbl(TargetWidth)
@@ -126,8 +126,8 @@ Partial Public Class Tela_Rel_Vendas_Com_Desconto : Inherits JaltaRioTela_Acopla
         If _Tela_Escolhida IsNot Nothing Then
             Dim OwnerWindow = Janela_Responsavel
             Dim BranchElement As FrameworkElement = Me
-            Dim BranchHeight As Decimal = 392 + (_Tela_Escolhida.Padding.Right + _Tela_Escolhida.Padding.Left)
-            Dim BranchWidth As Decimal = 508 + (_Tela_Escolhida.Padding.Top + _Tela_Escolhida.Padding.Bottom)
+            Dim BranchHeight As Decimal = 392 + (_Tela_Escolhida.Padding.Top + _Tela_Escolhida.Padding.Bottom)
+            Dim BranchWidth As Decimal = 508 + (_Tela_Escolhida.Padding.Right + _Tela_Escolhida.Padding.Left)
             ' Each click attaches these handlers to the screen just found. Unloading always
             ' returns the screen to Tela_Raiz's minimum size.
             AddHandler _Tela_Escolhida.Unloaded, Sub()

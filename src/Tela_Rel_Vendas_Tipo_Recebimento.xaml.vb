@@ -34,10 +34,10 @@ Public Class Tela_Rel_Vendas_Tipo_Recebimento
         If Tela_Busca Is Nothing = False Then
             Dim OwnerWindow As Window = Janela_Responsavel
             Dim Target As FrameworkElement = Me
-            ' Example: with left and right padding of 10 each this is 412, and with top and bottom
+            ' Example: with top and bottom padding of 10 each this is 412, and with left and right
             ' padding of 40 and 10 the width below is 558.
-            Dim TargetHeight As Decimal = 392 + (Tela_Busca.Padding.Right + Tela_Busca.Padding.Left)
-            Dim TargetWidth As Decimal = 508 + (Tela_Busca.Padding.Top + Tela_Busca.Padding.Bottom)
+            Dim TargetHeight As Decimal = 392 + (Tela_Busca.Padding.Top + Tela_Busca.Padding.Bottom)
+            Dim TargetWidth As Decimal = 508 + (Tela_Busca.Padding.Right + Tela_Busca.Padding.Left)
 
             ' When the panel leaves, the screen shrinks back to Tela_Raiz's minimum size. When the
             ' panel loads, it grows to the target size.
@@ -101,8 +101,8 @@ Public Class Tela_Rel_Vendas_Tipo_Recebimento
         If Tela_Busca Is Nothing = False Then
             Dim OwnerWindow As Window = Janela_Responsavel
             Dim Target As FrameworkElement = Me
-            Dim TargetHeight As Decimal = 392 + (Tela_Busca.Padding.Right + Tela_Busca.Padding.Left)
-            Dim TargetWidth As Decimal = 508 + (Tela_Busca.Padding.Top + Tela_Busca.Padding.Bottom)
+            Dim TargetHeight As Decimal = 392 + (Tela_Busca.Padding.Top + Tela_Busca.Padding.Bottom)
+            Dim TargetWidth As Decimal = 508 + (Tela_Busca.Padding.Right + Tela_Busca.Padding.Left)
 
             AddHandler Tela_Busca.Unloaded,
                 Sub()

@@ -86,8 +86,8 @@ Public Class Tela_Relatorio_SAT_CFe_Emitidos
             Dim Janela As Window = Janela_Responsavel
             Dim Element As FrameworkElement = Me
             ' Worked example: padding of 10 on each side gives 392 + 20 = 412.
-            Dim StoredWidth As Decimal = CDec(392 + (sub_tabela.Padding.Right + sub_tabela.Padding.Left))
-            Dim StoredHeight As Decimal = CDec(508 + (sub_tabela.Padding.Top + sub_tabela.Padding.Bottom))
+            Dim StoredWidth As Decimal = CDec(392 + (sub_tabela.Padding.Top + sub_tabela.Padding.Bottom))
+            Dim StoredHeight As Decimal = CDec(508 + (sub_tabela.Padding.Right + sub_tabela.Padding.Left))
 
             ' When the search screen closes, the screen shrinks back to Tela_Raiz's minimum size,
             ' 290 by 150 in the markup.

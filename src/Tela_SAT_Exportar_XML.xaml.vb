@@ -115,8 +115,8 @@ Public Class Tela_SAT_Exportar_XML
 
             ' Example: with a padding of 10 on every side, Altura is 392 + 20 = 412 and Largura is
             ' 508 + 20 = 528.
-            Dim Altura As Decimal = CDec(392 + (Tela.Padding.Right + Tela.Padding.Left))
-            Dim Largura As Decimal = CDec(508 + (Tela.Padding.Top + Tela.Padding.Bottom))
+            Dim Altura As Decimal = CDec(392 + (Tela.Padding.Top + Tela.Padding.Bottom))
+            Dim Largura As Decimal = CDec(508 + (Tela.Padding.Right + Tela.Padding.Left))
 
             ' When the lookup panel closes, the screen animates back to Tela_Raiz's minimum size.
             AddHandler Tela.Unloaded, Sub()

@@ -39,8 +39,8 @@ Public Class Tela_Rel_Estoque_Serie
             ' were current when the panel opened.
             Dim Janela As Window = Janela_Responsavel
             Dim Elemento As FrameworkElement = Me
-            Dim Altura As Decimal = CDec(392 + (Tela_Busca.Padding.Right + Tela_Busca.Padding.Left))
-            Dim Largura As Decimal = CDec(508 + (Tela_Busca.Padding.Top + Tela_Busca.Padding.Bottom))
+            Dim Altura As Decimal = CDec(392 + (Tela_Busca.Padding.Top + Tela_Busca.Padding.Bottom))
+            Dim Largura As Decimal = CDec(508 + (Tela_Busca.Padding.Right + Tela_Busca.Padding.Left))
 
             ' The handlers belong to this panel instance. Unload shrinks the screen back to
             ' Tela_Raiz's minimum size.
