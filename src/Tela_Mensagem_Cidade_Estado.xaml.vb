@@ -26,7 +26,7 @@ Partial Public Class Tela_Mensagem_Cidade_Estado
     ''' <summary>
     ''' Set only after the user confirms overwriting a duplicate header. While True, the duplicate
     ''' check in Valida_Gravacao and the unsaved-edit prompt before moving are both skipped. It is
-    ''' cleared only at the end of a save whose Gravar_Linha does not throw.
+    ''' cleared when a save attempt ends, whether or not Gravar_Linha throws.
     ''' </summary>
     Private _Ignorar_Substituir_Linha As Boolean = False
     Public Property Tela_Busca As Tela_Busca_Simples(Of S9_Classe_Dados.S9DbContext, S9_Classe_Dados.Mensagem_Cidade_Estado, S9_Classe_Dados.Mensagem_Cidade_Estado, S9_Classes.Classe_Mensagem_Cidade_Estado, Tela_Mensagem_Cidade_Estado)
@@ -144,7 +144,7 @@ Partial Public Class Tela_Mensagem_Cidade_Estado
                 Log.Escrever(Enum_Modulo.Cadastros, Enum_Telas.Mensagens_Cidade_Estado, Enum_Acao_INTERMEDIARIO.Inclusão, Log_Descr)
             Else
                 Log_Descr = "Alterou mensagem do tipo " & Controlador.Linha.Tipo & " para " & Cidade_Valor
-                Log.Escrever(Enum_Modulo.Cadastros, Enum_Telas.Mensagens_Cidade_Estado, Enum_Acao_INTERMEDIARIO.Inclusão, Log_Descr)
+                Log.Escrever(Enum_Modulo.Cadastros, Enum_Telas.Mensagens_Cidade_Estado, Enum_Acao_INTERMEDIARIO.Alteracao, Log_Descr)
             End If
             _Ignorar_Substituir_Linha = False
         Catch ex As S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco
@@ -170,6 +170,8 @@ Partial Public Class Tela_Mensagem_Cidade_Estado
         Catch ex As Exception
             e.Ocorreu_Erro = True
             Dialogo.Exibir(Tela_Busca.Tela_Raiz, Tela_Busca.Tela_Em_Si, "Erro", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, Controle_Erro)
+        Finally
+            _Ignorar_Substituir_Linha = False
         End Try
     End Sub
     ''' <summary>
@@ -225,12 +227,12 @@ Partial Public Class Tela_Mensagem_Cidade_Estado
 
     Public Sub Setar_Foco(Optional ByVal Procura_Codigo As Object = 0, Optional ByVal Ignorar_Foco As Boolean = False) Implements ITela_Edicao_Local.Setar_Foco
         If Ignorar_Foco = True Then Exit Sub
-        Filial_Busca.Focus()
         ' A positive code means the key fields are already filled, so focus goes to the message.
         If Procura_Codigo > 0 Then
             Mensagem.Focus()
             Exit Sub
         End If
+        Filial_Busca.Focus()
         If Filial_Busca.IsEnabled Then
             Filial_Busca.Focus()
         Else
