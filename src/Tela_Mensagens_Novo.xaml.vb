@@ -23,6 +23,7 @@ Partial Public Class Tela_Mensagens_Novo
     Private _Controlador_Mensagens As Classe_Mensagens
     Private _Controlador_Recentes As Classe_Ultimos_Acessos
     Private _Controlador_Funcionarios As Classe_Funcionarios
+    Private _Tipo As Classe_Mensagens.Tipo_Nova_Mensagem
 
     'Controlador para buscar as fotos dos funcionarios(remetentes)
     Private _Controlador_Funcionarios_Fotos As New Classe_Funcionarios_Fotos
@@ -42,6 +43,7 @@ Partial Public Class Tela_Mensagens_Novo
 
         _Controlador_Mensagens = Controlador_Mensagens
         _Controlador_Recentes = Controlador_Recentes
+        _Tipo = Tipo
 
         'limpa o controlador
         _Controlador_Mensagens.Nova_Linha()
@@ -164,7 +166,11 @@ Partial Public Class Tela_Mensagens_Novo
 
     Private Sub Tela_Mensagens_Novo_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
 
-        RTB.Focus()
+        If _Tipo = Classe_Mensagens.Tipo_Nova_Mensagem.Nova_Mensagem Then
+            TextBox_Assunto.Focus()
+        Else
+            RTB.Focus()
+        End If
 
     End Sub
 
