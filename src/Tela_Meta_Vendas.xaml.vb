@@ -108,12 +108,21 @@ Partial Public Class Tela_Meta_Vendas
         ' The continuation is scheduled on the synchronization context captured when Editar is
         ' called, so Editar has to be entered from the UI thread. It runs whether or not the
         ' lookup found a row.
-        Dim Task_Continuation = Task_Update_Tela.ContinueWith(Sub()
+        Dim Task_Continuation = Task_Update_Tela.ContinueWith(Sub(Tarefa As Task)
+
+                                                                  If Tarefa.IsFaulted Then
+                                                                      Busca_Lateral.IsEnabled = True
+                                                                      _DChecker.Pausado = False
+                                                                      Dialogo.Exibir(Tela_Raiz_Meta, Tela_Em_Si_Meta, "Erro", Tarefa.Exception.GetBaseException().Message, Nothing, Nothing, False, , , , B_Voltar_Meta)
+                                                                      Exit Sub
+                                                                  End If
 
                                                                   If IsNothing(Me.Parent) Then
                                                                       _Tela_Busca.Exibe_Tela_Edicao()
                                                                   End If
 
+                                                                  _DChecker.Start()
+                                                                  AtivaInativaCabecalho(Controlador.Linha.Ordem = 0)
 
                                                                   Setar_Foco(Valor_Localizar)
 
@@ -291,7 +300,7 @@ Partial Public Class Tela_Meta_Vendas
                 Detalhado_Comparar.Add(New Classe_Detalhe_Valores_Comparar_Log With {.Nome_Campo_Comparar = "Periodo_Inicio", .Nome_Campo_Apresentar = "Período Início"})
                 Detalhado_Comparar.Add(New Classe_Detalhe_Valores_Comparar_Log With {.Nome_Campo_Comparar = "Periodo_Fim", .Nome_Campo_Apresentar = "Período Fim"})
 
-                Log_Detalhado.Gravar_Log_Detalhado(Funcoes_Util_Dados.Modulo_Log.Cadastros, Origem_Acao:=Tela_Origem_Logs.Cidades, Valores_Verificar:=Detalhado_Comparar,
+                Log_Detalhado.Gravar_Log_Detalhado(Funcoes_Util_Dados.Modulo_Log.Cadastros, Origem_Acao:=Tela_Enum, Valores_Verificar:=Detalhado_Comparar,
                                                    Complemento:=" Registro " & Controlador.Linha.Descricao)
 
             End If
