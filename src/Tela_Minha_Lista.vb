@@ -536,8 +536,6 @@ Public MustInherit Class Tela_Minha_Lista(Of Entidade As {BindableBase, INotifyP
                     End If
                 Case Key.F4 ' Adicionar
                     If Me.B_Adicionar.IsEnabled Then Me.B_Adicionar_Click()
-                Case Key.L And (Keyboard.PrimaryDevice.Modifiers = (ModifierKeys.Alt Or ModifierKeys.Control))
-                    If Me.B_Minha_Lista.IsEnabled Then Me.Mostra_Esconde_Minha_Lista()
                 Case Key.Escape ' Cancelar/fechar
                     ' Escape closes through Fechar(False) directly rather than through
                     ' Clicou_Cancelar.
@@ -549,6 +547,13 @@ Public MustInherit Class Tela_Minha_Lista(Of Entidade As {BindableBase, INotifyP
             Select Case Key
                 Case Key.F2
                     Me.Mostra_Esconde_Minha_Lista()
+                Case Else
+                    e.Handled = False
+            End Select
+        ElseIf isCtrlDown And isAltDown Then
+            Select Case Key
+                Case Key.L
+                    If Me.B_Minha_Lista.IsEnabled Then Me.Mostra_Esconde_Minha_Lista()
                 Case Else
                     e.Handled = False
             End Select
