@@ -245,8 +245,8 @@ Public Class Tela_Minha_Lista_Baixa_Descontados
             ' item does not) OrElse (list holds no cheque and the new item does). Only mixing
             ' cheques with other types is refused. Non-cheque types may be mixed with each other.
             ' Only the first item of each list is compared.
-            If Controlador.Minha_Lista.First.Tipo_Conta = Ex_Enumeradores.Ler_Codigo(Enumerador.Financeiro.Tipos_Conta.Cheque) And Controlador.Lista_Filtrada.First.Tipo_Conta <> Ex_Enumeradores.Ler_Codigo(Enumerador.Financeiro.Tipos_Conta.Cheque) OrElse _
-                Controlador.Minha_Lista.First.Tipo_Conta <> Ex_Enumeradores.Ler_Codigo(Enumerador.Financeiro.Tipos_Conta.Cheque) And Controlador.Lista_Filtrada.First.Tipo_Conta = Ex_Enumeradores.Ler_Codigo(Enumerador.Financeiro.Tipos_Conta.Cheque) Then
+            If Controlador.Minha_Lista.First.Tipo_Conta = Ex_Enumeradores.Ler_Codigo(Enumerador.Financeiro.Tipos_Conta.Cheque) And Controlador.Lista_Filtrada_Selecionados.First.Tipo_Conta <> Ex_Enumeradores.Ler_Codigo(Enumerador.Financeiro.Tipos_Conta.Cheque) OrElse _
+                Controlador.Minha_Lista.First.Tipo_Conta <> Ex_Enumeradores.Ler_Codigo(Enumerador.Financeiro.Tipos_Conta.Cheque) And Controlador.Lista_Filtrada_Selecionados.First.Tipo_Conta = Ex_Enumeradores.Ler_Codigo(Enumerador.Financeiro.Tipos_Conta.Cheque) Then
                 Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", "Apenas um tipo de conta pode ser adicionado à 'Minha Lista'.", Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, Nothing, Nothing, "", TextAlignment.Center, False, True, False)
                 Exit Sub
             End If
