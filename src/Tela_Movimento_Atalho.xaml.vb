@@ -82,11 +82,14 @@ Public Class Tela_Movimento_Atalho
         ' and Esc ignore Shift and act the same either way.
         Dim Modifier_Shift_UP As Boolean = (Keyboard.PrimaryDevice.Modifiers And ModifierKeys.Shift) = ModifierKeys.Shift 'Faco as funcoes F1 - F9 quando pressionar apenas F1 - F9 sem modificador algum, e com shift, F1 - F8
         Select Case e.Key 'Escolhe tecla clicada
-            ' Unlike the other keys, neither F1 branch checks IsEnabled, so both actions run even
-            ' if their button is disabled.
+            ' Unlike the other keys, the Help branch of F1 does not check IsEnabled, so Help runs
+            ' even if its button is disabled.
             Case Key.F1 'Help ou Enviar Email
                 If Modifier_Shift_UP Then 'Enviar Email
-                    B_Enviar_Email_Click()
+                    If B_Enviar_Email.IsEnabled Then
+                        B_Enviar_Email.Focus()
+                        B_Enviar_Email_Click()
+                    End If
                 Else 'Help
                     ' Each action focuses its button before calling it, so the keyboard path
                     ' leaves focus where a mouse click would.
