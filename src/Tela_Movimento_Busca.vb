@@ -99,6 +99,9 @@ Public MustInherit Class Tela_Movimento_Busca(Of Tipo_Controlador As Classe_Movi
                 End Try
             End Sub)
 
+        'Movimento em uso em outro local
+        If Erro_Checkout Then MessageBox.Show("Este movimento já está aberto em outro local.", Titulo, MessageBoxButton.OK, MessageBoxImage.Warning)
+
         'Se tiver erro sai fora
         If Ret.Excecao_Capturada OrElse Not Operacao_Correta Then Exit Sub
     End Sub
