@@ -615,11 +615,11 @@ Partial Public Class Tela_Movimento_Encomendas
 
 
             If Me.DataGrid_Encomendas.SelectedItem IsNot Nothing Then
-                Me._DC.Start()
                 Dim Ordem As Integer = DirectCast(Me.DataGrid_Encomendas.SelectedItem, View_Encomendas).Ordem
 
 
                 Me.Controlador_Encomendas.Pesquisa_Encomenda(Ordem)
+                Me._DC.Start()
 
 
             End If
@@ -780,6 +780,7 @@ Partial Public Class Tela_Movimento_Encomendas
                 ' Both log texts are built before Apagar_Linha and Nova_Linha, while Linha
                 ' still holds the deleted order.
                 strMensagemLog = Me.Controlador_Encomendas.Linha.Ordem & " - Filial: " & Me.Controlador_Encomendas.Linha.Codigo_Filial & " - Cliente: " & Me.Controlador_Encomendas.Linha.Codigo_Cliente
+                Dim Ordem_Apagada As Integer = Me.Controlador_Encomendas.Linha.Ordem
 #Region "Log"
                 strLinhaBanco = "Ordem:" & Me.Controlador_Encomendas.Linha.Ordem &
                     " Filial:" & Me.Controlador_Encomendas.Linha.Codigo_Filial &
@@ -794,10 +795,11 @@ Partial Public Class Tela_Movimento_Encomendas
                 Log.Escrever([Enum].Modulo.FINANCEIRO, [Enum].Telas.Encomendas, [Enum].Acao_BASICO.Apagar, strLinhaBanco)
 #End Region
                 Me.Controlador_Encomendas.Nova_Linha()
-                ' Drops the deleted row from Lista so the grid stops showing it. This only
-                ' works when the order was opened by selecting that grid row.
-                If Me.DataGrid_Encomendas.SelectedItem IsNot Nothing Then
-                    Me.Controlador_Encomendas.Lista.Remove(DataGrid_Encomendas.SelectedItem)
+                ' Drops the deleted row from Lista so the grid stops showing it. The row is
+                ' matched by the deleted order's Ordem.
+                Dim Item_Apagado As View_Encomendas = Me.DataGrid_Encomendas.Items.OfType(Of View_Encomendas)().FirstOrDefault(Function(v) v.Ordem = Ordem_Apagada)
+                If Item_Apagado IsNot Nothing Then
+                    Me.Controlador_Encomendas.Lista.Remove(Item_Apagado)
                 End If
 
             Catch ex As Exception
