@@ -259,8 +259,8 @@ Public Class Tela_Movimento_Entrada
                                                                                 0,
                                                                                 Controlador_Movimento.Controlador_Vendedor_1.Linha.Codigo,
                                                                                 Controlador_Movimento.Controlador_Vendedor_1.Linha.Apelido,
-                                                                                Controlador_Movimento.Controlador_Vendedor_2.Linha.Ordem,
-                                                                                Controlador_Movimento.Controlador_Vendedor_1.Linha.Apelido,
+                                                                                Controlador_Movimento.Controlador_Vendedor_2.Linha.Codigo,
+                                                                                Controlador_Movimento.Controlador_Vendedor_2.Linha.Apelido,
                                                                                 0,
                                                                                 "")
 
@@ -1732,24 +1732,19 @@ Public Class Tela_Movimento_Entrada
                 Dim itens_nao_importados As Dictionary(Of Movimento_Item, Exception) = Nothing
                 Mostrar_Espera_Detalhada("Importando itens...")
 
-                Await Executar_Acao_Assincrona(
-                    Async Sub()
+                ' The import runs on the thread pool through Task.Run. Importando_XML is
+                ' cleared only after the import finishes, so the flag stays set for the
+                ' whole import.
+                Await Task.Run(
+                    Sub()
 
-                        ' The import runs on the thread pool through Task.Run. Importando_XML is
-                        ' cleared only after the import finishes, so the flag stays set for the
-                        ' whole import.
-                        Await Task.Run(
-                            Sub()
-
-                                itens_nao_importados = Me.Controlador_Movimento.Importar_Itens_Sem_Configuracao(Controlador_Movimento, False, False)
-
-                            End Sub)
-
-                        Controlador_Movimento.Importando_XML = False
-
-                        Grava_Log_V2(S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Outros, "Importou Itens.")
+                        itens_nao_importados = Me.Controlador_Movimento.Importar_Itens_Sem_Configuracao(Controlador_Movimento, False, False)
 
                     End Sub)
+
+                Controlador_Movimento.Importando_XML = False
+
+                Grava_Log_V2(S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Outros, "Importou Itens.")
 
                 Fechar_Espera_Detalhada()
 
@@ -1874,14 +1869,14 @@ Public Class Tela_Movimento_Entrada
         AddHandler Tela_Importar.Fechou_Tela,
         Sub()
 
+            ' Import mode ends only when this screen closes. The import itself does not end it.
+            Me.Controlador_Movimento.Importando_XML = False
+
             Dim Tela = Retorna_Objeto_Foco_Aba_Atual()
             If Tela Is Nothing Then
                 Exit Sub
             End If
             Tela.Focus()
-
-            ' Import mode ends only when this screen closes. The import itself does not end it.
-            Me.Controlador_Movimento.Importando_XML = False
 
         End Sub
 
@@ -2083,8 +2078,12 @@ Public Class Tela_Movimento_Entrada
 
                 Dim Controlador As Classe_Movimento_Entrada_Tela_Entrada = CType(Me.Instancia_Controlador(), Classe_Movimento_Entrada_Tela_Entrada)
 
-                Controlador.Acha1(Function(F) F.Ordem = Movimento.Ordem)
-                Controlador.Desfazer_Pedido_Compra()
+                Try
+                    Controlador.Acha1(Function(F) F.Ordem = Movimento.Ordem)
+                    Controlador.Desfazer_Pedido_Compra()
+                Finally
+                    Controlador.Dispose()
+                End Try
 
                 Grava_Log_V2(S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Outros, "Desfez pedido de compra")
 
