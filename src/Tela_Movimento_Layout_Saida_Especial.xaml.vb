@@ -64,11 +64,15 @@ Partial Public Class TelaSaidaEspecial
 
 #Region " Verifica Swtich "
 
+    Private _Cabecalho_Adicionado As Boolean
+
     ''' <summary>
-    ''' WPF raises Loaded again each time the screen re-enters the visual tree, and each run adds
-    ''' another header control.
+    ''' WPF raises Loaded again each time the screen re-enters the visual tree; the header control
+    ''' is added only on the first run.
     ''' </summary>
     Private Sub Tela_Movimento_Layout_Saida_Especial_Loaded(sender As Object, e As Windows.RoutedEventArgs) Handles Me.Loaded
+        If Me._Cabecalho_Adicionado Then Return
+        Me._Cabecalho_Adicionado = True
         ' Grid_Container_Cabecalho is row 6 of Tela_Em_Si, between the list total and the footer
         ' menus.
         Me.Grid_Container_Cabecalho.Children.Add(New UC_Movimento_Layout_Especial_Cabecalho_Prod_Serv)
