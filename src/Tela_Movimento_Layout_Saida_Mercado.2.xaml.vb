@@ -160,10 +160,14 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
             Else
                 ' The element leaves the list only when the mouse leaves it, so a second click
                 ' without moving away is blocked.
-                AddHandler CType(e.OriginalSource, FrameworkElement).MouseLeave, Sub()
-                                                                                     'Libera o elemento da coleção
-                                                                                     _Dicionario_Elementos.Remove(CType(e.OriginalSource, FrameworkElement))
-                                                                                 End Sub
+                Dim Elemento As FrameworkElement = CType(e.OriginalSource, FrameworkElement)
+                Dim Ao_Sair As System.Windows.Input.MouseEventHandler = Nothing
+                Ao_Sair = Sub(s, a)
+                              'Libera o elemento da coleção
+                              _Dicionario_Elementos.Remove(Elemento)
+                              RemoveHandler Elemento.MouseLeave, Ao_Sair
+                          End Sub
+                AddHandler Elemento.MouseLeave, Ao_Sair
                 'Adiciona o elemento à coleção
                 _Dicionario_Elementos.Add(CType(e.OriginalSource, FrameworkElement))
             End If
