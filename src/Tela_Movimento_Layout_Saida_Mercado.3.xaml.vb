@@ -62,11 +62,12 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
         If Tela_Filha IsNot Nothing Then
             Objeto_Retorno_Foco = Tela_Filha.Predict_Focus
         End If
-        If Objeto_Retorno_Foco IsNot Nothing Then
+        If Objeto_Retorno_Foco Is Nothing Then
             Objeto_Retorno_Foco = Tela_Raiz.PredictFocus(System.Windows.Input.FocusNavigationDirection.Right)
-        Else
-            ' With no child screen, or no prediction from it, the header's product search box
-            ' receives focus.
+        End If
+        If Objeto_Retorno_Foco Is Nothing Then
+            ' With no prediction from the child screen or the root, the header's product search
+            ' box receives focus.
             Objeto_Retorno_Foco = _UC_Movimento_Prod_Serv_Cabecalho.Busca_ProdServ
         End If
 
@@ -391,7 +392,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
     End Sub
 
     Protected Overridable Function Instanciar_Tela_Inicio(Tela_Pai As Tela_Movimento_Layout_Saida_Mercado, Ordem_Operacao_Inicial As Integer, Ordem_Cli_For_Inicial As Long, Ordem_Vendedor_Inicial As Integer, Ordem_Tabela_Inicial As Integer, Ordem_Vendedor2_Inicial As Integer, Ordem_Comissionado_Inicial As Integer, Cod_Modelo_Nota As String, Cod_Indicador_Presencial As String) As UC_Movimento_Layout_Mercado_Inicial
-        Return New UC_Movimento_Layout_Mercado_Inicial(Tela_Pai, Ordem_Operacao_Inicial, Ordem_Cli_For_Inicial, Me.Controlador_Movimento_Tela_Saida.Configuracoes_Movimento.ORDEM_VENDEDOR1_PADRAO, Ordem_Tabela_Inicial, Ordem_Vendedor2_Inicial, Ordem_Comissionado_Inicial, Cod_Modelo_Nota, Cod_Indicador_Presencial)
+        Return New UC_Movimento_Layout_Mercado_Inicial(Tela_Pai, Ordem_Operacao_Inicial, Ordem_Cli_For_Inicial, Ordem_Vendedor_Inicial, Ordem_Tabela_Inicial, Ordem_Vendedor2_Inicial, Ordem_Comissionado_Inicial, Cod_Modelo_Nota, Cod_Indicador_Presencial)
     End Function
 
     Protected Sub Chama_Tela_Inicio()
