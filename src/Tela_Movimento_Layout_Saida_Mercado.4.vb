@@ -213,15 +213,17 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
 #Region "Inicio"
     Private Sub Tela_Movimento_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         Static PopupsCarregados As Boolean
-        PopupsCarregados = True
+        If Not PopupsCarregados Then
+            PopupsCarregados = True
 
-        ' Menu_Fiscal always returns the same instance, and a WPF element can have only one
-        ' parent. It must not be added to a second panel.
-        Grid_Host_Menu_Fiscal.Children.Add(Menu_Fiscal)
+            ' Menu_Fiscal always returns the same instance, and a WPF element can have only one
+            ' parent. It must not be added to a second panel.
+            Grid_Host_Menu_Fiscal.Children.Add(Menu_Fiscal)
 
-        ' Listens for Click events that bubble up from buttons inside the list items, rather than
-        ' for selection changes.
-        Listbox_Documentos_Fiscais.AddHandler(Button.ClickEvent, New RoutedEventHandler(AddressOf Listbox_Documentos_Fiscais_Selecionou_Modelo))
+            ' Listens for Click events that bubble up from buttons inside the list items, rather than
+            ' for selection changes.
+            Listbox_Documentos_Fiscais.AddHandler(Button.ClickEvent, New RoutedEventHandler(AddressOf Listbox_Documentos_Fiscais_Selecionou_Modelo))
+        End If
 
         Verificar_Necessidade_Tela_Inicio()
         Tela_Aviso_Contingencia_Movimento.Exibir(Tela_Raiz, Tela_Em_Si)
