@@ -72,7 +72,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado
                 Controlador_Movimento.Troca_Vendedor2(Vendedor.Ordem)
 
                 If Not Controlador_Movimento.Controlador_Itens.Linha.Linha_Banco_Dados.Codigo = "" Then
-                    Controlador_Movimento.Controlador_Itens.Linha.Detalhe_Vendedor1.Desabilita_Buscas = True
+                    Controlador_Movimento.Controlador_Itens.Linha.Detalhe_Vendedor2.Desabilita_Buscas = True
                     Controlador_Movimento.Controlador_Itens.Linha.Detalhe_Vendedor2.Valor_Chave = Vendedor.Ordem
                     Controlador_Movimento.Controlador_Itens.Linha.Detalhe_Vendedor2.Valor_Chave = Controlador_Movimento.Controlador_Vendedor_2.Linha.Codigo
                     Controlador_Movimento.Controlador_Itens.Linha.Detalhe_Vendedor2.Valor_Detalhe = Controlador_Movimento.Controlador_Vendedor_2.Linha.Nome
