@@ -276,8 +276,8 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado_Fiscal
                                                              ' open, because AndAlso stops at the first False. If
                                                              ' the cancellation throws, the error is shown and
                                                              ' the selected record is not loaded.
-                                                             If (Not Ambiente.Fiscal.Geral.Instancia.Somente_Cadastro) AndAlso Impressora_Fiscal.Instancia.Cupom_Aberto AndAlso Controlador_Fiscal.Cancela_Cupom_Fiscal Then
-                                                                 Selecionar(Entidade_Selecionada.Ordem)
+                                                             If (Not Ambiente.Fiscal.Geral.Instancia.Somente_Cadastro) AndAlso Impressora_Fiscal.Instancia.Cupom_Aberto AndAlso Not Controlador_Fiscal.Cancela_Cupom_Fiscal Then
+                                                                 Exit Sub
                                                              End If
                                                          Catch ex As Exception
                                                              Dialogo_Modal.Mostrar("Erro", ex.Message)
