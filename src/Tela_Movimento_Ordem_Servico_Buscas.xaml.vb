@@ -63,6 +63,8 @@ Public Class Tela_Movimento_Ordem_Servico_Buscas
         AddHandler _Pesquisa_Tecnico.Alterou_Template, Sub(send, Nome_Template) _Pesquisa_Tecnico.Controlador.Pesquisar_Fotos =
             (Nome_Template = "Busca_Completa_Funcionarios")
 
+        _Pesquisa_Tecnico.Controlador.Pesquisar_Fotos = (_Pesquisa_Tecnico.Layout_Inicial = "Busca_Completa_Funcionarios")
+
         _Pesquisa_Tecnico.Abrir_Selecao(_Container, _Container_Desabilitar, Combo_Tipo_OS,
                                               CType(CType(Tecnico_Busca, JaltaRioControls.JaltaRioTextBox), System.Windows.Controls.TextBox).Text, Nothing, Tecnico_Busca, False,
                                                         True, True, True, True)
