@@ -62,30 +62,37 @@ Partial Public Class Tela_Movimento_Ordem_Servico_Configuracoes_Adicionar_Situac
             ' saving. An Ordem of 0 means the row is new.
             Dim Esta_Adicionando As Boolean = Tela_Pai.Controlador.Controlador_Situacoes.Linha.Ordem = 0
 
-            Tela_Pai.Controlador.Controlador_Situacoes.Gravar_Linha()
+            Dim Confirmou_Concluida As Boolean = False
+            Dim Situacao_Anterior As Configuracoes_Ordem_Servico_Situacoes = Nothing
 
             ' The row asks for the concluded mark, but Habilita_Concluido is False. The existing
             ' holder of the mark is looked up in the parent list and must give it up first.
             If Tela_Pai.Controlador.Controlador_Situacoes.Linha.Concluida And Tela_Pai.Controlador.Controlador_Situacoes.Habilita_Concluido = False Then
-                Dim Situacao_Anterior = (From Sit In Tela_Pai.Controlador.Controlador_Situacoes.Lista Select Sit_Convertida = DirectCast(Sit, Configuracoes_Ordem_Servico_Situacoes) Where Sit_Convertida.Concluida = True).FirstOrDefault
+                Situacao_Anterior = (From Sit In Tela_Pai.Controlador.Controlador_Situacoes.Lista Select Sit_Convertida = DirectCast(Sit, Configuracoes_Ordem_Servico_Situacoes) Where Sit_Convertida.Concluida = True).FirstOrDefault
 
                 ' The default answer is "Não". Declining sets Ocorreu_Erro so the save button
                 ' treats the save as failed, and the dirty checker is not restarted.
                 If Dialogo_Modal.Mostrar("Atenção", "A situação '" & Situacao_Anterior.Nome_Situacao & "' já está configurada para definir uma OS como concluída." & vbNewLine & "Deseja realmente alterar?", ControleFoco, {"Sim", "Não"}, {"Estilo_Botao_Apagar", "Estilo_Botao_Busca"}, False, "Não", Tamanhos_Dialogo_Modal.Media) = "Sim" Then
-                    Dim Gerais As New S9_Classes.Classe_Configuracoes_Gerais_Ordem_Servico_Situacoes
-                    ' Loads the previous holder by its Ordem into a separate data object, clears
-                    ' its flag and saves it.
-                    Gerais.Acha1(Function(S) S.Ordem = Situacao_Anterior.Ordem, Nothing, True)
-                    Gerais.Linha.Concluida = False
-                    Gerais.Gravar_Linha()
-
-                    ' Clears the in-memory list entry as well, so the parent list shows only one
-                    ' concluded status.
-                    Situacao_Anterior.Concluida = False
+                    Confirmou_Concluida = True
                 Else
                     e.Ocorreu_Erro = True
                     Exit Sub
                 End If
+            End If
+
+            Tela_Pai.Controlador.Controlador_Situacoes.Gravar_Linha()
+
+            If Confirmou_Concluida = True Then
+                Dim Gerais As New S9_Classes.Classe_Configuracoes_Gerais_Ordem_Servico_Situacoes
+                ' Loads the previous holder by its Ordem into a separate data object, clears
+                ' its flag and saves it.
+                Gerais.Acha1(Function(S) S.Ordem = Situacao_Anterior.Ordem, Nothing, True)
+                Gerais.Linha.Concluida = False
+                Gerais.Gravar_Linha()
+
+                ' Clears the in-memory list entry as well, so the parent list shows only one
+                ' concluded status.
+                Situacao_Anterior.Concluida = False
             End If
 
             ' A new row is copied into a fresh list object. An edited row is copied onto the list
