@@ -512,11 +512,13 @@ Public Class Tela_Movimento_Ordem_Servico_Lancamento
 
         Else
 
-            ' Novo clears the screen, asking about unsaved changes, before the chosen order is
-            ' loaded by its Ordem.
+            ' Novo clears the screen, asking about unsaved changes. The chosen order is loaded by
+            ' its Ordem only when the screen was actually cleared.
             Me.Novo()
 
-            Me.Editar(Entidade_Selecionada.Ordem)
+            If Not Me._DChecker.IsDirty AndAlso Me.Controlador.Controlador_Itens.Qtde_Original_Itens = Me.Controlador.Controlador_Itens.Lista_Sem_Excluidos.Count Then
+                Me.Editar(Entidade_Selecionada.Ordem)
+            End If
 
             ' Editar has only started the lookup at this point, so the search screen is removed
             ' while the load is still running in the background.
@@ -1106,6 +1108,11 @@ Public Class Tela_Movimento_Ordem_Servico_Lancamento
 
             JaltaRio_Funcoes.Extensoes_Opacidade.Exibir(Me.Balao_Desacoplar, 100, 0, Nothing, True)
 
+            If Me._Timer IsNot Nothing Then
+                Me._Timer.Stop()
+                Me._Timer.Dispose()
+            End If
+
             Me._Timer = New System.Timers.Timer()
 
             Me._Timer.Interval = 5000
@@ -1218,7 +1225,15 @@ Public Class Tela_Movimento_Ordem_Servico_Lancamento
 
         S9_Funcoes.Modulo_Animacoes.Exibir_Tela(Me._Espera_Pesquisa, Me.Tela_Raiz, Me.Tela_Em_Si, True, 300, 0, True)
         ' The copy runs on the thread pool, and the spinner is hidden only after it finishes.
-        Await Task.Run(Sub() Me.Controlador.Copiar_OS(Entidade_Copiar))
+        Try
+            Await Task.Run(Sub() Me.Controlador.Copiar_OS(Entidade_Copiar))
+        Catch ex As Exception
+            S9_Funcoes.Dialogo.Exibir(Me.Tela_Raiz,
+                                      Me.Tela_Em_Si,
+                                      "Atenção",
+                                      ex.Message,
+                                      Nothing, Nothing, False, "", S9_Funcoes.Tamanhos_Dialogo_Modal.Padrão)
+        End Try
         S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(Me._Espera_Pesquisa, 300, 0, True)
     End Sub
 
@@ -1336,6 +1351,8 @@ Public Class Tela_Movimento_Ordem_Servico_Lancamento
                                    ' place, so those values become the clean baseline. _Editando
                                    ' is cleared last, which lets side-list moves happen again.
                                    Me._DChecker.Start()
+
+                                   Me.Ocultar_Espera_Circular_Pesquisa()
 
                                    Me._Espera_Pesquisa = Nothing
 
