@@ -120,14 +120,15 @@ Public Class Tela_Movimento_Ordem_Servico_Manutencao : Inherits UserControl : Im
 
     Private Async Sub Gravar()
         Dim Erro_Campo As S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco = Nothing
+        Dim Erro_Geral As Exception = Nothing
 
         _Espera_Gravar_OS = New Espera_Circular
 
         Modulo_Animacoes.Exibir_Tela(_Espera_Gravar_OS, Me.Tela_Raiz, Me.Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
 
         ' Erro_Campo is written inside the worker lambda and read after the Await, which
-        ' completes only after the lambda has returned. Only Campo_Obrigatorio_Branco is
-        ' caught here; any other exception from Controlador.Gravar surfaces at the Await. The
+        ' completes only after the lambda has returned. Campo_Obrigatorio_Branco goes to
+        ' Erro_Campo; any other exception from Controlador.Gravar goes to Erro_Geral. The
         ' spinner is not hidden here; _Controlador_Gravacao_Concluida does that.
         Dim resultado = Await Task.Factory.StartNew(Function()
                                                         Dim tudo_certo As Boolean = True
@@ -137,6 +138,9 @@ Public Class Tela_Movimento_Ordem_Servico_Manutencao : Inherits UserControl : Im
 
                                                         Catch ex As S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco
                                                             Erro_Campo = ex
+                                                            tudo_certo = False
+                                                        Catch ex As Exception
+                                                            Erro_Geral = ex
                                                             tudo_certo = False
                                                         End Try
 
@@ -150,7 +154,13 @@ Public Class Tela_Movimento_Ordem_Servico_Manutencao : Inherits UserControl : Im
             Exit Sub
         End If
 
-        If Erro_Campo Is Nothing Then Exit Sub
+        If Erro_Campo Is Nothing Then
+            If Erro_Geral IsNot Nothing Then
+                B_Gravar.IsEnabled = True
+                Exibir_Dialogo("Atenção", Erro_Geral.Message, B_Gravar, False)
+            End If
+            Exit Sub
+        End If
 
         Dim Slider_Item As JaltaRioSliderItem = Nothing
         Dim Controle_A_Focar As Control = B_Gravar
@@ -673,8 +683,9 @@ Public Class Tela_Movimento_Ordem_Servico_Manutencao : Inherits UserControl : Im
 
         If Not String.IsNullOrEmpty(Me.TextBox_Sequencia.Text) Then
 
-            If Not String.IsNullOrEmpty(Me.TextBox_Sequencia.Text) AndAlso
-                CInt(Me.TextBox_Sequencia.Text) = Controlador.Controlador_Movimento_Ordem_Servico.Linha.Numero Then
+            Dim Numero_Digitado As Integer
+            If Integer.TryParse(Me.TextBox_Sequencia.Text, Numero_Digitado) AndAlso
+                Numero_Digitado = Controlador.Controlador_Movimento_Ordem_Servico.Linha.Numero Then
                 Exit Sub
             End If
 
