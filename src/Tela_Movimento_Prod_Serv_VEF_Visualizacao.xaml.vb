@@ -33,6 +33,7 @@ Public Class Tela_Movimento_Prod_Serv_VEF_Visualizacao
         End Get
         Set(value As Classe_Movimento_Prod_Serv_Visualizacao_VEF)
             _Controlador = value
+            Me.DataContext = _Controlador
         End Set
     End Property
 
