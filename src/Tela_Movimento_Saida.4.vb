@@ -279,7 +279,7 @@ Partial Public Class Tela_Movimento_Saida
     Private Async Sub Executa_Transforma_Orcamento_Saida(ByVal Operacao As Operacoes)
         ' "Voltar" (no operation) goes back with nothing transformed.
         If Operacao Is Nothing Then Exit Sub
-        Await Copia_Saida(Operacao.Ordem)
+        Await Copia_Saida(Operacao.Ordem, Orcamento:=True, Apagar_Orcamento:=True)
     End Sub
 
     Private Sub Mantem_Orcamento_Cria_Venda_MouseUp(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles Mantem_Orcamento_Cria_Venda.MouseUp
@@ -302,7 +302,7 @@ Partial Public Class Tela_Movimento_Saida
 
     Private Async Sub Executa_Mantem_Orcamento_Cria_Venda(ByVal Operacao As Operacoes)
         ' Orcamento:=True keeps the quote and creates the sale from it. The quote-to-sale flow
-        ' above calls without it. "Voltar" (no operation) goes back with nothing created.
+        ' above also deletes the quote. "Voltar" (no operation) goes back with nothing created.
         If Operacao Is Nothing Then Exit Sub
         Await Copia_Saida(Operacao.Ordem, Orcamento:=True)
     End Sub
