@@ -156,8 +156,6 @@ Partial Public Class Tela_Movimento_Saida
         Dim Titulo_Busca As String = "Saídas - Busca"
         Dim Nome_Parametro_Classe_Saida As String = "Movimento_Saida"
 
-        Buscando_Movimento = Verdadeiro
-
         ' DirectCast throws if the caller passes a controller that is not
         ' Classe_Movimento_Saida_Tela_Saida.
         Dim Controlador_Saida = DirectCast(Controlador, Classe_Movimento_Saida_Tela_Saida)
@@ -189,6 +187,8 @@ Partial Public Class Tela_Movimento_Saida
                            Nothing)
             Exit Sub
         End If
+
+        Buscando_Movimento = Verdadeiro
 
         Dim Controle_Busca = New UC_Movimento_Busca_Filtro_Basico_Saida
 
