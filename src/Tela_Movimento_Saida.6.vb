@@ -276,6 +276,8 @@ Partial Public Class Tela_Movimento_Saida
         ' # Boletos para cada conta
         For Each Conta In Controlador_Movimento.Controlador_Financeiro.Controlador_Financeiro_Contas.Lista
 
+            If Not Lista_Contas.Contains(Conta.Ordem) Then Continue For
+
             ' # Verifica CNAB
             Select Case Conta.Instrucao_Bancaria
                 ' A single account with a CNAB registration or electronic payment instruction
@@ -446,7 +448,7 @@ Partial Public Class Tela_Movimento_Saida
             Exit Sub
         End If
         ' The order must be confirmed (stock posted) before items can be delivered.
-        If Controlador_Movimento.Linha.Efetivado_Estoque = False Then
+        If Not Controlador_Movimento.Linha.Efetivado_Estoque.GetValueOrDefault Then
             Exibir_Dialogo("Atenção", "Este Pedido de Venda ainda não foi confirmado.", B_Gravar)
             Exit Sub
         End If
