@@ -352,6 +352,8 @@ Partial Public Class Tela_Movimento_Saida
                 Controlador_Movimento.Controlador_Documentos_Fiscais_Referenciados.Linha.Ordem_Movimento = 0 Then
             If Controlador_Movimento.Controlador_Operacoes.Linha.Permite_Nota Then
                 Chamar_Tela_Nota_Fiscal_Referenciada(Sub() e.Chamar_Proxima())
+            Else
+                e.Chamar_Proxima()
             End If
         Else
             e.Chamar_Proxima()
