@@ -203,6 +203,10 @@ Partial Public Class Tela_Movimento_Saida
     Private Sub B_Gravar_Nota_Consumidor_Click(sender As Object, e As Windows.RoutedEventArgs) Handles B_Gravar_Nota_Consumidor.Click
         NFe_Entrada_Chave.Mensagem_Erro = ""
         Numero_NFe_Entrada.Mensagem_Erro = ""
+        Data_Nota_Consumidor.Mensagem_Erro = ""
+        Serie_Consumidor.Mensagem_Erro = ""
+        SubSerie_Consumidor.Mensagem_Erro = ""
+        Nota_Consumidor.Mensagem_Erro = ""
 
         Dim Erro As String = ""
 
