@@ -261,8 +261,8 @@ Partial Public Class Tela_Movimento_Saida
                                                                            0,
                                                                            Controlador_Movimento.Controlador_Vendedor_1.Linha.Codigo,
                                                                            Controlador_Movimento.Controlador_Vendedor_1.Linha.Apelido,
-                                                                           Controlador_Movimento.Controlador_Vendedor_2.Linha.Ordem,
-                                                                           Controlador_Movimento.Controlador_Vendedor_1.Linha.Apelido,
+                                                                           Controlador_Movimento.Controlador_Vendedor_2.Linha.Codigo,
+                                                                           Controlador_Movimento.Controlador_Vendedor_2.Linha.Apelido,
                                                                            0, "")
 
 
