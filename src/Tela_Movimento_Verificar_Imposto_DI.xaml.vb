@@ -375,9 +375,9 @@ Public Class Tela_Movimento_Verificar_Imposto_DI
         Animar_Altura(Tela, Tela.ActualHeight, Me.MinHeight, Nothing, 100, 0, Sub() Tela.Height = Me.MinHeight, True)
         Animar_Largura(Tela, Tela.ActualWidth, Me.MinWidth, Nothing, 100, 0, Sub() Tela.Width = Me.MinWidth, True)
 
-        ' The code is cleared before the checks, so cancelling or selecting nothing leaves the
-        ' supplier code empty.
-        Controlador_Item.Controlador_Prod_Serv_DI.Detalhe_Fornecedor.Valor_Chave = ""
+        ' The code is cleared only when a supplier was selected, so cancelling or selecting
+        ' nothing keeps the current supplier.
+        If Cancelado = False AndAlso Entidade_Selecionada IsNot Nothing Then Controlador_Item.Controlador_Prod_Serv_DI.Detalhe_Fornecedor.Valor_Chave = ""
 
         If Entidade_Selecionada Is Nothing Then Exit Sub
 
