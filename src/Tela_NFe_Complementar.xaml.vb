@@ -91,11 +91,7 @@ Partial Public Class Tela_NFe_Complementar
                 If Not String.IsNullOrEmpty(Resultado_Gravar.Retorno) Then
                     Dim Dialogo_CallBack_Opcional As Dialogo.CallBack_Opcional =
                         Sub()
-                            If Not String.IsNullOrEmpty(Resultado_Gravar.Retorno) Then
-                                Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", Resultado_Gravar.Retorno, , , , , Tamanhos_Dialogo_Modal.Pequeno, , B_Gravar)
-                            Else
-                                Me.MoveFocus(New System.Windows.Input.TraversalRequest(System.Windows.Input.FocusNavigationDirection.Next))
-                            End If
+                            Me.MoveFocus(New System.Windows.Input.TraversalRequest(System.Windows.Input.FocusNavigationDirection.Next))
                         End Sub
 
                     Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", Resultado_Gravar.Retorno, , , , , Tamanhos_Dialogo_Modal.Pequeno, , B_Gravar, Dialogo_CallBack_Opcional)
@@ -224,6 +220,7 @@ Partial Public Class Tela_NFe_Complementar
 
     Private Sub Sequencia_PreviewTextInput(sender As Object, e As TextCompositionEventArgs) Handles Sequencia.PreviewTextInput
         If Funcoes.Verifica_Tecla_Integer(e.Text, False) = "" Then
+            e.Handled = True
             Exit Sub
         End If
     End Sub
