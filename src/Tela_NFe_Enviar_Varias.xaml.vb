@@ -374,7 +374,7 @@ Public Class Tela_NFe_Enviar_Varias
         End If
 
         'Se a nota estiver denegada,
-        If Controlador.Item_Selecionado.Protocolo_Denegado <> "" Then
+        If Controlador.Item_Selecionado.Protocolo_Denegado <> "" OrElse (From F In Controlador.Lista_Selecionada Where F.Protocolo_Denegado <> "").Count > 0 Then
             Exibir_Dialogo("Atenção", "Essa NF-e está Denegada. Não é possível imprimir o Danfe.", B_Danfe)
             Exit Sub
         End If
