@@ -255,8 +255,13 @@ Public Class Tela_Parametros_Filial
     End Sub
 
     Private Sub Botoes_Controle_Tela_Antes_Fechar(sender As Object, e As ControleTelaEventArgs) Handles Botoes_Controle_Tela.Antes_Fechar
-        ' Only the DirtyChecker state is consulted when closing from the header. Mudou_Foto is
-        ' not.
+        ' A changed photo follows the same path as the Voltar button, which also consults the
+        ' DirtyChecker state.
+        If Me.Controlador.Mudou_Foto Then
+            e.Cancelar = True
+            Me.B_Voltar_Click()
+            Exit Sub
+        End If
         e.Cancelar = Not _DChecker.Confirma_Cancelar_Alteracoes(Me.B_Gravar, "Existem alterações não gravadas. Deseja sair assim mesmo?", False)
     End Sub
 
@@ -465,7 +470,7 @@ Public Class Tela_Parametros_Filial
                     S9_Classe_Dados.Util.Log.Log.Escrever(Modulo.EMPRESA, Telas.EMPRESA_FILIAL, Acao_BASICO.GRAVAR, texto_Log)
                 End If
                 If Mudou_CRT Then
-                    texto_Log = "Alterou Tipo Regime Tributário para " & Ambiente.Filial_Atual.Instancia.CRT & " na Filial Código " & Me.Controlador.Linha.Codigo
+                    texto_Log = "Alterou Tipo Regime Tributário para " & Me.Controlador.Linha.CRT & " na Filial Código " & Me.Controlador.Linha.Codigo
                     S9_Classe_Dados.Util.Log.Log.Escrever(Modulo.EMPRESA, Telas.EMPRESA_FILIAL, Acao_BASICO.GRAVAR, texto_Log)
                 End If
                 texto_Log = "Alterou a Filial - Código " & Me.Controlador.Linha.Codigo
