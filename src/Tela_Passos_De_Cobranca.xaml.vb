@@ -578,14 +578,18 @@ Public Class Tela_Passos_De_Cobranca
     ''' </summary>
     Private Sub _Timer_Elapsed(ByVal sender As System.Object, ByVal e As Timers.ElapsedEventArgs) Handles _Timer.Elapsed
 
-        Dispatcher.BeginInvoke(Sub()
-                                   Balao_Adicione_Passos.Ocultar(100, 0, Nothing, True)
-                               End Sub)
+        Dim Timer_Disparado As Timers.Timer = CType(sender, Timers.Timer)
+        Timer_Disparado.Stop()
 
-        _Timer.Stop()
-        ' Assigning to a WithEvents field detaches Elapsed from the old timer, so a tick
-        ' already queued can't reach this handler again.
-        _Timer = Nothing
+        ' Only the timer still current on the UI thread hides the balloon. Assigning to a
+        ' WithEvents field detaches Elapsed from the old timer, so a tick already queued
+        ' can't reach this handler again.
+        Dispatcher.BeginInvoke(Sub()
+                                   If _Timer Is Timer_Disparado Then
+                                       Balao_Adicione_Passos.Ocultar(100, 0, Nothing, True)
+                                       _Timer = Nothing
+                                   End If
+                               End Sub)
     End Sub
 
     Private Sub Mostra_Balao_Adicione_Passos()
