@@ -126,6 +126,7 @@ Partial Public Class Tela_Pastas
             End If
 
             _Controlador_Pastas.Acha1(Function(Pasta) Pasta.Ordem = Pasta_Selecionada.Ordem)
+            _DChecker.Start()
 
         End If
 
