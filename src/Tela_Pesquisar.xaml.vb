@@ -12,6 +12,8 @@ Partial Public Class ErrorSendDialog
         Try
             Modulo_Animacoes.Exibir_Tela(_Espera, Tela_Raiz, Tela_Em_Si)
             Await Controlador.Envia_Erros(Erros, Foto)
+            Modulo_Animacoes.Ocultar_Tela(_Espera, 300, 0, True, Sub()
+                                                                 End Sub, False, Nothing)
         Catch ex As Exception
             Modulo_Animacoes.Ocultar_Tela(_Espera, 300, 0, True, Sub() ShowErrorDialog(ex), False, Nothing)
         End Try
