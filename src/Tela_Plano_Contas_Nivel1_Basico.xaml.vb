@@ -291,14 +291,14 @@ Public Class Tela_Plano_Contas_Nivel1_Basico
 
             Dim _Acao As String = IIf(_Inseriu_Registro, "Gravou um novo registro", "Alterou um registro")
 
-            If S9_Ambiente.Ambiente.Filial_Atual.Instancia.Gravar_Log Then Me.Grava_Log(_Acao & " - Código " & Controlador.Linha.Codigo, Funcoes_Util_Dados.Tipo_Log.Inclusao)
+            If S9_Ambiente.Ambiente.Filial_Atual.Instancia.Gravar_Log Then Me.Grava_Log(_Acao & " - Código " & Controlador.Linha.Codigo, If(_Inseriu_Registro, Funcoes_Util_Dados.Tipo_Log.Inclusao, Funcoes_Util_Dados.Tipo_Log.Alteracao))
 
             If _Inseriu_Registro Then
                 Dim _Frase_Log = "Gravou o registro " & Controlador.Linha.Codigo
                 Log.Escrever([Enum].Modulo.Cadastros, [Enum].Telas.Cadastro_Plano_Contas1, [Enum].Acao_INTERMEDIARIO.Inclusao, _Frase_Log)
             Else
                 Dim _Frase_Log = "Alterou o registro " & Controlador.Linha.Codigo
-                Log.Escrever([Enum].Modulo.Cadastros, [Enum].Telas.Cadastro_Plano_Contas1, [Enum].Acao_INTERMEDIARIO.Inclusao, _Frase_Log)
+                Log.Escrever([Enum].Modulo.Cadastros, [Enum].Telas.Cadastro_Plano_Contas1, [Enum].Acao_INTERMEDIARIO.Alteracao, _Frase_Log)
             End If
 
         Catch _Ex As Campo_Obrigatorio_Branco
