@@ -287,7 +287,7 @@ Public Class Tela_Plano_Contas_Nivel2
                 Comparacoes.Add(New Classe_Detalhe_Valores_Comparar_Log With {.Nome_Campo_Comparar = "Nome", .Nome_Campo_Apresentar = "Nome"})
                 Comparacoes.Add(New Classe_Detalhe_Valores_Comparar_Log With {.Nome_Campo_Comparar = "Inativo", .Nome_Campo_Apresentar = "Inativo"})
 
-                Funcoes_Log.Gravar_Log_Detalhado(Modulo_Log.Cadastro, Tela_Origem_Logs.Financeiro_Plano_Contas_P1, Comparacoes, " Registro " & Controlador.Linha.Codigo)
+                Funcoes_Log.Gravar_Log_Detalhado(Modulo_Log.Cadastro, Tela_Enum, Comparacoes, " Registro " & Controlador.Linha.Codigo)
             End If
         Catch ex As S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco
             e.Ocorreu_Erro = True
