@@ -476,6 +476,9 @@ Partial Public Class Tela_Plano_Contas_Nivel2_Basico
     ''' reloaded here.
     ''' </summary>
     Private Sub Lista_Cadastrados_MouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles Lista_Cadastrados.MouseUp
+        Dim linha As Plano_Contas2 = Lista_Cadastrados.SelectedItem
+        If linha Is Nothing OrElse (linha.Ordem = Controlador.Linha.Ordem AndAlso Not B_Gravar.IsEnabled) Then Return
+        If Not _DChecker.Confirma_Cancelar_Alteracoes(B_Gravar) Then Return
         Selecionar_Item_da_Lista()
     End Sub
 
