@@ -74,22 +74,34 @@ Public Class Tela_Plano_Contas_Nivel3
     End Sub
 
     Public Async Sub Editar(Valor_Localizar As Object, Optional Volta_Primeira_Aba As Boolean = True, Optional Procura_Codigo As Object = 0, Optional Usar_Ordem As Boolean = False) Implements ITela_Edicao_Local.Editar
-        ' Acha1 runs on a worker thread, and UI work is sent back through the Dispatcher. The
-        ' method returns before the lookup ends.
-        Dim tsk = Task.Run(Sub()
-                               If Not _Tela_Busca.Controlador.Acha1(Valor_Localizar, Usar_Ordem) _
-                               Then
-                                   Me.Dispatcher.BeginInvoke(Sub()
-                                                                 ' A nonzero Procura_Codigo means a code was
-                                                                 ' searched, and a miss is left silent. With 0 a
-                                                                 ' blank row is started and the user is warned.
-                                                                 If Procura_Codigo = 0 Then
-                                                                     _Tela_Busca.Controlador.Nova_Linha()
-                                                                     S9_Funcoes.Dialogo_Modal.Mostrar("Atenção", "O registro não foi encontrado.", Me.B_Novo)
-                                                                 End If
-                                                             End Sub)
-                               End If
-                           End Sub)
+        ' Acha1 runs on the UI thread, so the controller and its context are not used by two
+        ' threads at once. The not-found handling is sent through the Dispatcher.
+        Try
+            If Not _Tela_Busca.Controlador.Acha1(Valor_Localizar, Usar_Ordem) _
+            Then
+                Me.Dispatcher.BeginInvoke(Sub()
+                                              ' A nonzero Procura_Codigo means a code was
+                                              ' searched, and a miss is left silent. With 0 a
+                                              ' blank row is started and the user is warned.
+                                              If Procura_Codigo = 0 Then
+                                                  _Tela_Busca.Controlador.Nova_Linha()
+                                                  S9_Funcoes.Dialogo_Modal.Mostrar("Atenção", "O registro não foi encontrado.", Me.B_Novo)
+                                              End If
+                                          End Sub)
+            Else
+                ' A stored record is shown: its code can no longer be edited and the checker
+                ' baseline is reset to the loaded values.
+                Codigo.IsEnabled = False
+                _DChecker.Pausado = False
+                _DChecker.Start()
+            End If
+        Catch ex As Exception
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Erro" _
+                           , ex.Message _
+                           , Modal:=Tamanhos_Dialogo_Modal.Medio _
+                           , Controle_Foco:=B_Novo _
+                           , TextAlignment:=TextAlignment.Center)
+        End Try
     End Sub
 
 
