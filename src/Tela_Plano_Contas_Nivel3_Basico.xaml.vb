@@ -472,6 +472,13 @@ Public Class PlanoContasNivel3Tela
     ''' here.
     ''' </summary>
     Private Sub Lista_Cadastrados_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles Lista_Cadastrados.MouseUp
+        If Lista_Cadastrados.SelectedIndex < 0 Then Exit Sub
+
+        If Not _DChecker.Confirma_Cancelar_Alteracoes(B_Gravar, "Existem alterações não gravadas. Deseja sair assim mesmo?", False) Then
+            Lista_Cadastrados.SelectedIndex = -1
+            Exit Sub
+        End If
+
         Selecionar_Item_da_Lista()
     End Sub
 
