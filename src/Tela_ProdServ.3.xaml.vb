@@ -346,7 +346,7 @@ Partial Public Class Tela_ProdServ
                     _UC_Impostos.NBS.Mensagem_Erro = ex.Message
                 Case "Fracionado"
                     UC_Ativo = _UC_Fracionamento
-                    Aba_Impostos.IsEnabled = True
+                    Aba_Fracionamento.IsEnabled = True
                     Ctrl_Bar = _UC_Fracionamento.Button_Adiciona_Fracionado
                 Case "Código ANP"
                     UC_Ativo = _UC_Info_Fiscal
@@ -484,7 +484,7 @@ Partial Public Class Tela_ProdServ
         End Try
 
         ' This is reached only from the Catch blocks, each of which sets Msg_Ocorrencia first.
-        Dim Dialogo As Dialogo = New Dialogo(Tela_Raiz, Tela_Em_Si, "Atenção", Msg_Ocorrencia, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, , , )
+        Dim Dialogo As Dialogo = New Dialogo(Tela_Raiz, Tela_Em_Si, "Atenção", Msg_Ocorrencia, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, , Ctrl_Bar)
     End Sub
 
 #End Region
