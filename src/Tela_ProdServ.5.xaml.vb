@@ -120,8 +120,12 @@ Partial Public Class Tela_ProdServ
                                   "Atenção",
                                   "O funcionário '" + Usuario_Atual.Instancia.Apelido + "' não tem permissão para abrir a tela de configurações.",
                                   Foco_Apos_Fechar:=B_Novo)
-                       ' Returning here bypasses the removal of Chama_Click_Menu_Item at the end
-                       ' of this method.
+                       ' Returning here skips the end of this method, so Chama_Click_Menu_Item is
+                       ' removed first.
+                       If Chama_Click_Menu_Item IsNot Nothing Then
+                           RemoveHandler Editar_Terminou, Chama_Click_Menu_Item
+                           Chama_Click_Menu_Item = Nothing
+                       End If
                        Exit Sub
                    End If
 
@@ -281,8 +285,12 @@ Partial Public Class Tela_ProdServ
                                       "Atenção",
                                       "Encontre ou grave um registro antes.",
                                       Foco_Apos_Fechar:=_UC_Cadastrais.Codigo)
-                       ' Returning here bypasses the removal of Chama_Click_Menu_Item at the end
-                       ' of this method.
+                       ' Returning here skips the end of this method, so Chama_Click_Menu_Item is
+                       ' removed first.
+                       If Chama_Click_Menu_Item IsNot Nothing Then
+                           RemoveHandler Editar_Terminou, Chama_Click_Menu_Item
+                           Chama_Click_Menu_Item = Nothing
+                       End If
                        Exit Sub
                    Else
                        Dim Tela_Busca As New DocumentRegistrationScreen
