@@ -222,7 +222,7 @@ Public Class Tela_ProdServ_Alteracoes
 
             Dim Msg As String = "Alterou filtro: " & Campo_Alterado & " - " & Alteracoes & " registro(s)"
 
-            Log.Escrever(Modulo.Cadastros, Telas.Tela_ProdServ_Alteracoes, Acao_INTERMEDIARIO.Buscou, Msg)
+            Log.Escrever(Modulo.Cadastros, Telas.Tela_ProdServ_Alteracoes, Acao_INTERMEDIARIO.Alterou, Msg)
 
         Catch ex As Exception
             S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, B_Alterar, Nothing, "", TextAlignment.Center, False, True, False)
