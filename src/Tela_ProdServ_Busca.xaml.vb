@@ -25,6 +25,7 @@ Public Class Tela_ProdServ_Busca
     Private WithEvents _Bg_Busca As BackgroundWorker
     Private _Tela_Sem_Registro As New Tela_Sem_Registro
     Private _Editando As Boolean = False
+    Private _Erro_Busca As Exception
 
     Public Sub New()
         ' Esta chamada é exigida pelo designer.
@@ -144,6 +145,10 @@ Public Class Tela_ProdServ_Busca
         _Controlador_Produtos.Pesquisar(CStr(_Parametros("Texto_Buscar")))
     End Sub
 
+    Private Sub Registra_Erro_Busca(sender As Object, e As RunWorkerCompletedEventArgs) Handles _Bg_Busca.RunWorkerCompleted
+        _Erro_Busca = e.Error
+    End Sub
+
     Private Sub Fim_Busca() Handles _Bg_Busca.RunWorkerCompleted
         'Vai atualizar as informacoes de paginacao
         Me.L_Num_Pagina.Text = "Página " & _Controlador_Produtos.Pagina_Atual
@@ -175,7 +180,9 @@ Public Class Tela_ProdServ_Busca
 
                                 ' The placeholder is added only after the spinner is gone.
                                 ' Busca_Dados removes it again before the next search starts.
-                                If _Controlador_Produtos.Lista_Tem_Registros = False Then
+                                If _Erro_Busca IsNot Nothing Then
+                                    MessageBox.Show(_Erro_Busca.Message)
+                                ElseIf _Controlador_Produtos.Lista_Tem_Registros = False Then
                                     Me.Grid_Busca.Children.Add(_Tela_Sem_Registro)
                                 End If
                             End Sub), True)
