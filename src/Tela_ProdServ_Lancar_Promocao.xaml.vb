@@ -165,6 +165,11 @@ Partial Public Class Tela_ProdServ_Lancar_Promocao
 
         S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(Me._Espera_Circular, 200, 0, True, Sub()
                                                                                     End Sub, False, Nothing)
+        If Not String.IsNullOrEmpty(Mensagem_Exception) Then
+            Me._Espera_Circular = Nothing
+            S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", Mensagem_Exception, Nothing, Nothing, False, "", S9_Funcoes.Tamanhos_Dialogo_Modal.Pequeno, Nothing, Me.B_Gravar, Nothing, "", TextAlignment.Center, False, True, False)
+            Exit Sub
+        End If
         ' The detail records how many rows the controller reported as updated.
         If Ambiente.Filial_Atual.Instancia.Gravar_Log Then
             Grava_Log("Lançou promoções - Ordem Tabela " & Controlador.Controlador_Filtro.Ordem_Tabela, Funcoes_Util_Dados.Tipo_Log.Editar, "Registro(s) alterado(s): " & Qtde)
@@ -215,6 +220,7 @@ Partial Public Class Tela_ProdServ_Lancar_Promocao
             Case Key.F2
                 ' Botao Gravar - Lança as promoções.
                 If Me.B_Gravar.IsEnabled Then
+                    If S9_Funcoes.Seguranca.Classe_Segurancas.Consultar_Seguranca(Ambiente.Usuario_Atual.Instancia.Ordem, "Lancar_Promocoes", S9_Funcoes.Seguranca.Classe_Segurancas.Tipo_Funcao.Alterar, Me.B_Gravar, "", True) = False Then Exit Sub
                     Me.B_Gravar.Focus()
                     ' This path always returns focus to Tabela_Preco, whichever tab is open.
                     Me._Dialogo_Lancar = New S9_Funcoes.Dialogo(Tela_Raiz, Tela_em_Si, "Lançar Promoções", "Deseja lançar promoções para esse(s) " & Controlador.Lista_Promocao.Count & " produto(s)?", New String() {"Sim", "Não"}, (New String() {"Estilo_Botao_Apagar", "Estilo_Botao_Busca"}), False, "Não", S9_Funcoes.Tamanhos_Dialogo_Modal.Pequeno, Nothing, Me.UC_Promocao.Tabela_Preco, False, "", True, False)
