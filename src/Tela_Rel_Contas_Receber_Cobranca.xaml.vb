@@ -54,8 +54,8 @@ Partial Public Class Tela_Rel_Contas_Receber_Cobranca
                 Dim Target As FrameworkElement = Me
                 ' The panel's padding is added to the fixed size. For example, 20 on each side
                 ' gives 392 + 40 = 432.
-                Dim TargetWidth = CDec(392 + (.Padding.Right + .Padding.Left))
-                Dim TargetHeight = CDec(508 + (.Padding.Top + .Padding.Bottom))
+                Dim TargetWidth = CDec(392 + (.Padding.Top + .Padding.Bottom))
+                Dim TargetHeight = CDec(508 + (.Padding.Right + .Padding.Left))
 
                 AddHandler _Janela.Unloaded, Sub()
                                                  Modulo_Animacoes.Animar_Altura(Target, CInt(Target.ActualHeight), CInt(Tela_Raiz.MinHeight), Nothing, 100, 0, Sub() Target.Height = Tela_Raiz.MinHeight, True)
@@ -274,7 +274,7 @@ Partial Public Class Tela_Rel_Contas_Receber_Cobranca
 
     Private Sub Tela_Rel_Contas_Receber_Cobranca_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
 
-        ' Handled is set first and cleared only in Case Else, so P (with or without Ctrl) and
+        ' Handled is set first and cleared only in Case Else, so Ctrl+P and
         ' Escape never reach other handlers, even when printing is skipped.
         e.Handled = True
 
@@ -290,6 +290,8 @@ Partial Public Class Tela_Rel_Contas_Receber_Cobranca
 
                     End If
 
+                Else
+                    e.Handled = False
                 End If
 
             Case Key.Escape
