@@ -89,12 +89,7 @@ Partial Public Class Tela_Cli_For
         Me.Controlador_Cli_For.Linha.Ordem_Cidade = Entidades_Selecionada.First.Ordem
         Me.Controlador_Cli_For.Linha.Cidade_Entr = Entidades_Selecionada.First.Cidade
         Me.Controlador_Cli_For.Linha.Estado_Entr = Entidades_Selecionada.First.UF
-        _Controlador_Cli_For.Controlador_Cidade_Entrega.VerificaCodigoIBGE(Me.Controlador_Cli_For.Linha.Cidade_Entr, Me.Controlador_Cli_For.Linha.Estado_Entr)
-        If _Controlador_Cli_For.Controlador_Cidade_Entrega.Codigo_Cidade_IBGE = 0 Then
-            _UC_Entrega.Exibe_Icone_IBGE_Atencao()
-        Else
-            _UC_Entrega.Exibe_Icone_IBGE_Ok()
-        End If
+        _UC_Entrega.VerificarCodigoIBGE()
     End Sub
 
     ''' <summary>
