@@ -24,8 +24,6 @@ Public Class Tela_Parametros_Filial_Busca
     Private WithEvents _BG_Busca As New BackgroundWorker
     'Saber se somente busca ou se chama a filial
     Private _Somente_Busca As Boolean
-    'Erro ocorrido na última busca
-    Private _Erro_Busca As Exception
     '--------------------------------------------------------------------------------------------------------------------------------
     'Evento achou uma filial
     Public Event Achou_Filial(Filial As Integer)
@@ -74,30 +72,25 @@ Public Class Tela_Parametros_Filial_Busca
     ''' </summary>
     Public Sub Busca(sender As Object, e As DoWorkEventArgs) Handles _BG_Busca.DoWork
         Dim Dados As Dictionary(Of String, Object) = e.Argument
-        _Erro_Busca = Nothing
 
-        Try
-            ' Only one mode runs: Proxima wins over Anterior, and the search text is used only when
-            ' neither is set.
-            If Dados("Proxima") = True Then
-                _Controlador_Filial.Proxima_Pagina()
+        ' Only one mode runs: Proxima wins over Anterior, and the search text is used only when
+        ' neither is set.
+        If Dados("Proxima") = True Then
+            _Controlador_Filial.Proxima_Pagina()
 
-            ElseIf Dados("Anterior") = True Then
-                _Controlador_Filial.Pagina_Anterior()
+        ElseIf Dados("Anterior") = True Then
+            _Controlador_Filial.Pagina_Anterior()
 
-            Else
-                _Controlador_Filial.Pesquisar(Dados("Texto_Buscar"))
+        Else
+            _Controlador_Filial.Pesquisar(Dados("Texto_Buscar"))
 
-            End If
-        Catch ex As Exception
-            _Erro_Busca = ex
-        End Try
+        End If
     End Sub
-    Public Sub Fim_Busca() Handles _BG_Busca.RunWorkerCompleted
-        If _Erro_Busca IsNot Nothing Then
+    Public Sub Fim_Busca(sender As Object, e As RunWorkerCompletedEventArgs) Handles _BG_Busca.RunWorkerCompleted
+        If e.Error IsNot Nothing Then
             Grid_Busca.Children.Remove(_Espera_Busca)
             _Espera_Busca = Nothing
-            MessageBox.Show("Não foi possível realizar a busca." & vbCrLf & _Erro_Busca.Message)
+            MessageBox.Show("Não foi possível realizar a busca." & vbCrLf & e.Error.Message)
             Exit Sub
         End If
 
