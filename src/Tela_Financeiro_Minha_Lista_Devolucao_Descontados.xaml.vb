@@ -99,7 +99,6 @@ Public Class Tela_Financeiro_Minha_Lista_Devolucao_Descontados
                 Dim Taxa As Decimal
                 If _Valores_Taxa_Contas.TryGetValue(F.Ordem, Taxa) Then
                     F.Valor_Taxa = Taxa
-                    _Valores_Taxa_Contas.Remove(F.Ordem)
                 End If
             Next
             _Valores_Taxa_Contas.Clear()
