@@ -100,6 +100,7 @@ Public Class Tela_Recebimento_Avulso
         ' Checkout is started here; cancelling the payment screen releases it through
         ' Libera_Movimento_Checkout.
         Controlador.Inicia_Checkout()
+        Try
         Controlador.Carrega_Configuracoes_Tela_Recebimento()
 
         _Tela_Recebimento = New ReceiptPaymentScreen(Controlador.Controlador_Movimento.Controlador_Formas_Recebimento_Pagamento, Nothing, Nothing)
@@ -142,6 +143,10 @@ Public Class Tela_Recebimento_Avulso
         Validar_Configuracoes_Financeiro_Tabela_Preco(_Tela_Recebimento)
 
         Modulo_Animacoes.Exibir_Tela(_Tela_Recebimento, Tela_Raiz, Tela_Em_Si, True, 300, 0, True, Sub() _Tela_Recebimento.Caixa_Busca.Focus(), Nothing, True, Nothing)
+        Catch
+            Controlador.Libera_Movimento_Checkout()
+            Throw
+        End Try
         ' Handlers are attached to the new payment screen created on this call, so each receipt
         ' gets its own set.
         AddHandler _Tela_Recebimento.Cancelou, Sub() Controlador.Libera_Movimento_Checkout()
@@ -382,7 +387,7 @@ Public Class Tela_Recebimento_Avulso
                     B_Mostrar_Venda_Click()
                 End If
             Case Input.Key.F6
-                If B_Imprimir_Ticket.IsEnabled = True Then
+                If B_Atualizar.IsEnabled AndAlso B_Atualizar.IsVisible Then
                     B_Atualizar_Click()
                 End If
             Case Input.Key.Escape
@@ -412,7 +417,7 @@ Public Class Tela_Recebimento_Avulso
         Catch ex1 As Excecoes.Validacao.Campo_Obrigatorio_Branco
             Select Case ex1.Nome_Campo
                 Case "Item Selecionado"
-                    Campo = B_Receber
+                    Campo = B_Mostrar_Venda
                     Menssagem_Dialogo = "Selecione uma saída para continuar. Favor Corrigir."
             End Select
         Catch ex As Exception
