@@ -788,6 +788,9 @@ Public Class ReceiptPaymentScreen
 
     Public Sub Substituir_Controlador(ByVal Novo As Classe_Formas_Recebimento_Pagamento_v2)
         _Controlador = Novo
+        Juros_Atual = _Controlador.Juros
+        Multa_Atual = _Controlador.Multa
+        Desconto_Atual = _Controlador.Desconto
         Me.DataContext = _Controlador
         _UC_Rec_Cartoes.Substituir_Controlador(_Controlador.Controlador_Cartoes)
 
