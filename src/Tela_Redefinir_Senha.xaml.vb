@@ -67,6 +67,7 @@ Partial Public Class Tela_Redefinir_Senha
         Else
             If e.SystemKey = Key.F4 And _Alt_Pressionado Then
                 e.Handled = True
+                Exit Sub
             End If
         End If
 
