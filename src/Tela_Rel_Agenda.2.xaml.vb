@@ -59,6 +59,7 @@ Partial Public Class Tela_Rel_Agenda
             Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
         Catch ex As Exception
             Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 End Class
