@@ -71,8 +71,9 @@ Partial Public Class Tela_Rel_Analise_Contas_Recebidas_Receber
             End With
             Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
         Catch ex As Exception
-            ' Kept last so it cannot capture the validation types; it only hides the wait screen.
+            ' Kept last so it cannot capture the validation types; it hides the wait screen and shows the error.
             Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 End Class
