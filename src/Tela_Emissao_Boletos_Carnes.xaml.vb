@@ -163,8 +163,8 @@ Public Class Tela_Emissao_Boletos_Carnes
 
 
     Private Sub Tela_Emissao_Boletos_Carnes_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
-        ' The key is marked handled up front and released only in Case Else, so P and Escape never
-        ' reach other handlers, even when P comes without Ctrl.
+        ' The key is marked handled up front and released in Case Else and for P without Ctrl, so
+        ' Ctrl+P and Escape never reach other handlers.
         e.Handled = True
 
         ' Control is tested with a bitwise And, so Ctrl+P still prints when Shift or Alt is held
@@ -181,6 +181,8 @@ Public Class Tela_Emissao_Boletos_Carnes
                     If btnImprimir.IsEnabled Then
                         btnImprimir_Click()
                     End If
+                Else
+                    e.Handled = False
                 End If
 
             Case Key.Escape

@@ -58,8 +58,8 @@ Public Class Tela_Rel_Analise_Contas_Recebidas_Receber
 
 #Region "Botões Controle da Tela"
     Private Sub Tela_Relatorio_Analise_Contas_Recebidas_Receber_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Input.KeyEventArgs) Handles Me.KeyDown
-        ' Every key starts as handled. Only keys that fall to Case Else go on to the rest of the
-        ' tree.
+        ' Every key starts as handled. Only keys that fall to Case Else, and P without Control, go
+        ' on to the rest of the tree.
         e.Handled = True
         Dim Pressionado_Control As Boolean = ((Keyboard.PrimaryDevice.Modifiers And ModifierKeys.Control) = ModifierKeys.Control)
 
@@ -71,6 +71,8 @@ Public Class Tela_Rel_Analise_Contas_Recebidas_Receber
                     If Me.btnImprimir.IsEnabled Then
                         Pesquisar_Analise_Contas()
                     End If
+                Else
+                    e.Handled = False
                 End If
             Case Key.Escape
                 Botoes_Controle_Tela.Fechar()

@@ -182,6 +182,8 @@ Public Class Tela_Rel_Compromissos
                     If Me.btnImprimir.IsEnabled Then
                         btnImprimir_Click()
                     End If
+                Else
+                    e.Handled = False
                 End If
 
             Case Key.Escape
