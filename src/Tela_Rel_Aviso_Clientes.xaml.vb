@@ -164,7 +164,7 @@ Public Class Tela_Rel_Aviso_Clientes
                                                                          "",
                                                                          Tamanhos_Dialogo_Modal.Medio,
                                                                          Nothing,
-                                                                         cboTabela,
+                                                                         Objeto_Focar,
                                                                          Nothing,
                                                                          "",
                                                                          TextAlignment.Center,
