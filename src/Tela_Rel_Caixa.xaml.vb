@@ -137,7 +137,13 @@ Public Class Tela_Rel_Caixa
 
         ' Printing is queued on the dispatcher, so it runs after this handler and the code that
         ' raised the event have returned.
-        Dispatcher.BeginInvoke(New UiCallback(Sub() Controlador.Imprimir()))
+        Dispatcher.BeginInvoke(New UiCallback(Sub()
+                                                  Try
+                                                      Controlador.Imprimir()
+                                                  Finally
+                                                      Ocultar_Tela(_Tela_Espera, 300, 0, True, Sub() btnImprimir.IsEnabled = True, False, Nothing)
+                                                  End Try
+                                              End Sub))
     End Sub
 
     Private Sub Tela_Rel_Caixa_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
