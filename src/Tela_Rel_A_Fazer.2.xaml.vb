@@ -47,7 +47,7 @@ Partial Public Class Tela_Rel_A_Fazer
                 End Select
             End With
             ' The hide is synchronous because Await cannot appear in a Catch block.
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Campo_Incorreto
             With ex
                 Select Case ex.Nome_Campo
@@ -56,7 +56,7 @@ Partial Public Class Tela_Rel_A_Fazer
                         _UC_Rel_A_Fazer.Dt_Final.Mensagem_Erro = ex.Message
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Exception
             Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
             MessageBox.Show(ex.Message)

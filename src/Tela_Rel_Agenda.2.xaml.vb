@@ -45,7 +45,7 @@ Partial Public Class Tela_Rel_Agenda
                         _Tab_Index = _UC_Rel_Agenda
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Campo_Incorreto
             ' Only a wrong final date is reported. Any other name thrown as Campo_Incorreto marks
             ' nothing.
@@ -56,7 +56,7 @@ Partial Public Class Tela_Rel_Agenda
                         _UC_Rel_Agenda.Dt_Final.Mensagem_Erro = ex.Message
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Exception
             Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
             MessageBox.Show(ex.Message)

@@ -46,7 +46,7 @@ Partial Public Class Tela_Rel_Analise_Contas_Recebidas_Receber
 
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Campo_Corporate
             ' Campo_Corporate for "Filial" points at the branch filter, which sits on the same tab
             ' as the dates.
@@ -58,7 +58,7 @@ Partial Public Class Tela_Rel_Analise_Contas_Recebidas_Receber
                         _Tab_Index = _UC_Rel_Analise_Contas
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Campo_Incorreto
             ' This comes after Campo_Corporate. The order only matters if one of these types
             ' derives from the other.
@@ -69,7 +69,7 @@ Partial Public Class Tela_Rel_Analise_Contas_Recebidas_Receber
                         _UC_Rel_Analise_Contas.Data_Ate.Mensagem_Erro = ex.Message
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Exception
             ' Kept last so it cannot capture the validation types; it hides the wait screen and shows the error.
             Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)

@@ -47,7 +47,7 @@ Partial Public Class Tela_Rel_Centro_De_Custo
                 End Select
             End With
             ' The hide is synchronous because Await cannot appear in a Catch block.
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Campo_Incorreto
             With ex
                 ' Only a wrong final date is mapped to a field.
@@ -57,10 +57,11 @@ Partial Public Class Tela_Rel_Centro_De_Custo
                         _UC_Rel_Consumo.Data_Ate.Mensagem_Erro = ex.Message
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Exception
-            ' This is the last handler; it only hides the wait screen.
+            ' This is the last handler; it hides the wait screen and shows the error.
             Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 End Class

@@ -53,7 +53,7 @@ Partial Public Class Tela_Rel_Compromissos
                         _Tab_Index = _UC_Rel_Compromissos
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Campo_Incorreto
             With ex
                 Select Case ex.Nome_Campo
@@ -62,7 +62,7 @@ Partial Public Class Tela_Rel_Compromissos
                         _UC_Rel_Compromissos.Dt_Final.Mensagem_Erro = ex.Message
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Exception
             ' This handler stays last so it cannot capture the validation types above. It only
             ' hides the wait screen.

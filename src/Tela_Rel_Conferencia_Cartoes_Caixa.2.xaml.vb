@@ -45,7 +45,7 @@ Partial Public Class Tela_Rel_Conferencia_Cartoes_Caixa
                         _Tab_Index = _UC_Conf_Pgto_Cartao
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
 
         Catch ex As Campo_Incorreto
             ' Only the final date is reported as incorrect; other names mark nothing.
@@ -56,7 +56,7 @@ Partial Public Class Tela_Rel_Conferencia_Cartoes_Caixa
                         _UC_Conf_Pgto_Cartao.Data_Ate.Mensagem_Erro = ex.Message
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Exception
             ' Any other failure only hides the wait screen.
             Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)

@@ -54,7 +54,7 @@ Partial Public Class Tela_Rel_Mensagens
                         _Tab_Index = _UC_Rel_Mensagens
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Campo_Incorreto
             ' Campo_Incorreto only marks the final date. The initial date is checked only for
             ' blank.
@@ -65,7 +65,7 @@ Partial Public Class Tela_Rel_Mensagens
                         _UC_Rel_Mensagens.Dt_Final.Mensagem_Erro = ex.Message
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Exception
             ' Await cannot appear in a Catch block, so every handler here uses the synchronous
             ' hide.

@@ -48,7 +48,7 @@ Partial Public Class Tela_Rel_Saldos_Contas
                         _Tab_Index = _UC_Rel_Saldo_Contas
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
 
         Catch ex As Campo_Corporate
             ' "Imprimir" here marks chkCaixa, and no tab is recorded for it.
@@ -59,7 +59,7 @@ Partial Public Class Tela_Rel_Saldos_Contas
                         _Ctrl_Focado = _UC_Rel_Saldo_Contas.chkCaixa
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Campo_Incorreto
             ' Only the final date is reported as incorrect.
             With ex
@@ -69,7 +69,7 @@ Partial Public Class Tela_Rel_Saldos_Contas
                         _UC_Rel_Saldo_Contas.Data_Ate.Mensagem_Erro = ex.Message
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Exception
             ' Any other failure only hides the wait screen.
             Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
