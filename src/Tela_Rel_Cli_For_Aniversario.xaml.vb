@@ -179,6 +179,7 @@ Public Class Tela_Rel_Cli_For_Aniversario
 
         If Not e.Exception Is Nothing Then
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", e.Exception.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Media, Nothing, Nothing, Sub() Me.MoveFocus(New System.Windows.Input.TraversalRequest(System.Windows.Input.FocusNavigationDirection.Next)), "", TextAlignment.Center, False, True, False)
+            Ocultar_Tela(Tela_Espera, 300, 0, True, Nothing, False, Nothing)
             Exit Sub
         End If
 
@@ -208,8 +209,8 @@ Public Class Tela_Rel_Cli_For_Aniversario
 
         ' Tamanho_Minimo becomes this screen's height and Tamanho_Maximo its width. Example:
         ' padding of 10 on every side gives 392 + 20 = 412 high and 508 + 20 = 528 wide.
-        Dim Tamanho_Minimo As Decimal = 392 + (Tela.Padding.Right + Tela.Padding.Left)
-        Dim Tamanho_Maximo As Decimal = 508 + (Tela.Padding.Top + Tela.Padding.Bottom)
+        Dim Tamanho_Minimo As Decimal = 392 + (Tela.Padding.Top + Tela.Padding.Bottom)
+        Dim Tamanho_Maximo As Decimal = 508 + (Tela.Padding.Right + Tela.Padding.Left)
 
         ' When the search screen unloads, this screen animates back to Tela_Raiz MinHeight and
         ' MinWidth, which are 142 and 392 in the XAML.
@@ -257,8 +258,8 @@ Public Class Tela_Rel_Cli_For_Aniversario
         Dim Janela As Window = Janela_Responsavel
         Dim Alvo As FrameworkElement = Me
 
-        Dim Tamanho_Minimo As Decimal = 392 + (Tela.Padding.Right + Tela.Padding.Left)
-        Dim Tamanho_Maximo As Decimal = 508 + (Tela.Padding.Top + Tela.Padding.Bottom)
+        Dim Tamanho_Minimo As Decimal = 392 + (Tela.Padding.Top + Tela.Padding.Bottom)
+        Dim Tamanho_Maximo As Decimal = 508 + (Tela.Padding.Right + Tela.Padding.Left)
 
         AddHandler Tela.Unloaded, Sub()
                                       Modulo_Animacoes.Animar_Altura(Alvo, CInt(Alvo.ActualHeight), CInt(Tela_Raiz.MinHeight), Nothing, 100, 0, Sub() Alvo.Height = Tela_Raiz.MinHeight, True)
