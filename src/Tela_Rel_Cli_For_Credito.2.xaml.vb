@@ -5,5 +5,5 @@ Imports S9_Funcoes
 ''' <summary>
 ''' No members are declared here. This code-behind adds nothing to the screen.
 ''' </summary>
-Public Class Tela_Rel_Cli_For_Credito
+Partial Public Class Tela_Rel_Cli_For_Credito
 End Class
