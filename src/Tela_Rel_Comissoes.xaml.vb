@@ -145,7 +145,10 @@ Public Class CommissionReportScreen
         e.Handled = True
 
         If e.Exception IsNot Nothing Then
-            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", e.Exception.Message, OnComplet_Opc:=Sub() Me.MoveFocus(New TraversalRequest(FocusNavigationDirection.Next)))
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", e.Exception.Message, OnComplet_Opc:=Sub()
+                                                                                                  Ocultar_Tela(_Espera_Circular)
+                                                                                                  Me.MoveFocus(New TraversalRequest(FocusNavigationDirection.Next))
+                                                                                              End Sub)
         Else
             Imprimir()
         End If
@@ -165,10 +168,14 @@ Public Class CommissionReportScreen
                                Application.Current.Dispatcher.BeginInvoke(New UiCallback(Sub()
                                                                                              ' Set before opening so that focus goes back to the
                                                                                              ' print button when the report closes.
-                                                                                             Relatorio.Retorno_Foco = Me.btnImprimir
-                                                                                             Me.Controlador.Abrir_Relatorios()
+                                                                                             Try
+                                                                                                 Relatorio.Retorno_Foco = Me.btnImprimir
+                                                                                                 Me.Controlador.Abrir_Relatorios()
 
-                                                                                             If _Espera_Circular IsNot Nothing Then Ocultar_Tela(_Espera_Circular)
+                                                                                                 If _Espera_Circular IsNot Nothing Then Ocultar_Tela(_Espera_Circular)
+                                                                                             Catch ex As Exception
+                                                                                                 Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, OnComplet_Opc:=Sub() Ocultar_Tela(_Espera_Circular))
+                                                                                             End Try
                                                                                          End Sub))
                            End Sub)
 
