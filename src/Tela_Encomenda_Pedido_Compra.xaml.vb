@@ -191,8 +191,8 @@ Public Class Tela_Encomenda_Pedido_Compra
         ' Photos are searched only in the full layout. The flag is set now for the opening layout
         ' and again on each template change.
         AddHandler _Pesquisa_Fornecedor_Cliente.Alterou_Template,
-        Sub()
-            _Pesquisa_Fornecedor_Cliente.Controlador.Pesquisar_Fotos = _Pesquisa_Fornecedor_Cliente.Layout_Inicial = "Busca_Completa_CliFor"
+        Sub(send, Nome_Template)
+            _Pesquisa_Fornecedor_Cliente.Controlador.Pesquisar_Fotos = Nome_Template = "Busca_Completa_CliFor"
         End Sub
 
         _Pesquisa_Fornecedor_Cliente.Controlador.Pesquisar_Fotos = _Pesquisa_Fornecedor_Cliente.Layout_Inicial = "Busca_Completa_CliFor"

@@ -215,7 +215,7 @@ Public Class CreditEntrySearchScreen
             _Pesquisa_Fornecedor_Cliente = New Tela_Busca_Simples(Of S9DbContext, Cli_For, Cli_For_Movimento, Classe_Cli_For, Tela_Cli_For)(IIf(Fornecedor, "Fornecedores", "Clientes") & " - Busca", {"Busca_Simples_CliFor", "Busca_Media_CliFor", "Busca_Completa_CliFor"}, "Estilo_Expander_Busca_Financeiro", "Estilo_Borda_Externa_Financeiro")
 
             ' Photos are loaded only while the full layout is active.
-            AddHandler _Pesquisa_Fornecedor_Cliente.Alterou_Template, Sub() Me.Dispatcher.Invoke(Sub() _Pesquisa_Fornecedor_Cliente.Controlador.Pesquisar_Fotos = (_Pesquisa_Fornecedor_Cliente.Layout_Inicial = "Busca_Completa_CliFor"))
+            AddHandler _Pesquisa_Fornecedor_Cliente.Alterou_Template, Sub(send, Nome_Template) Me.Dispatcher.Invoke(Sub() _Pesquisa_Fornecedor_Cliente.Controlador.Pesquisar_Fotos = (Nome_Template = "Busca_Completa_CliFor"))
 
             'Configurações iniciais do Filtro
             With _Pesquisa_Fornecedor_Cliente.Controlador.Controlador_Filtro

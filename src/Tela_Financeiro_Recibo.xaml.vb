@@ -281,7 +281,7 @@ Public Class Tela_Financeiro_Recibo
 
         ' Photo search is on only for the full layout. It is set now and again on every template
         ' change.
-        AddHandler _Pesquisa_Fornecedor_Cliente.Alterou_Template, Sub() _Pesquisa_Fornecedor_Cliente.Controlador.Pesquisar_Fotos = (_Pesquisa_Fornecedor_Cliente.Layout_Inicial = "Busca_Completa_CliFor")
+        AddHandler _Pesquisa_Fornecedor_Cliente.Alterou_Template, Sub(send, Nome_Template) _Pesquisa_Fornecedor_Cliente.Controlador.Pesquisar_Fotos = (Nome_Template = "Busca_Completa_CliFor")
         _Pesquisa_Fornecedor_Cliente.Controlador.Pesquisar_Fotos = (_Pesquisa_Fornecedor_Cliente.Layout_Inicial = "Busca_Completa_CliFor")
 
         Cli_For.Controlador_Filtro.Tipo_Cliente = True
@@ -359,7 +359,7 @@ Public Class Tela_Financeiro_Recibo
 
         _Pesquisa_Fornecedor_Cliente = New Tela_Busca_Simples(Of S9DbContext, Cli_For, Cli_For_Movimento, Classe_Cli_For, Tela_Cli_For)("Fornecedores - Busca", {"Busca_Simples_CliFor", "Busca_Media_CliFor", "Busca_Completa_CliFor"}, "Estilo_Expander_Busca_Financeiro", "Estilo_Borda_Externa_Financeiro", "Nome", New CustomerSupplierSearchFilterView(), Controlador:=Cli_For)
 
-        AddHandler _Pesquisa_Fornecedor_Cliente.Alterou_Template, Sub() _Pesquisa_Fornecedor_Cliente.Controlador.Pesquisar_Fotos = (_Pesquisa_Fornecedor_Cliente.Layout_Inicial = "Busca_Completa_CliFor")
+        AddHandler _Pesquisa_Fornecedor_Cliente.Alterou_Template, Sub(send, Nome_Template) _Pesquisa_Fornecedor_Cliente.Controlador.Pesquisar_Fotos = (Nome_Template = "Busca_Completa_CliFor")
         _Pesquisa_Fornecedor_Cliente.Controlador.Pesquisar_Fotos = (_Pesquisa_Fornecedor_Cliente.Layout_Inicial = "Busca_Completa_CliFor")
 
         _Pesquisa_Fornecedor_Cliente.MinHeight = Me.ActualHeight

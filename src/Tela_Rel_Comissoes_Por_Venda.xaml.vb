@@ -188,17 +188,17 @@ Partial Public Class Tela_Rel_Comissoes_Por_Venda
                     _Botao_Responsavel = Text_Filial
                     'Apresenta mensagem criando o erro no campo.
                     Text_Filial.Mensagem_Erro = ex.Message
-
-                    ' For this field the waiting screen is hidden and the validation message
-                    ' is shown anchored to Text_Filial.
-                    Modulo_Animacoes.Ocultar_Tela(Tela_Espera, callback:=Sub()
-
-                                                                             'Exibe Mensagem de Validação
-                                                                             Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Objeto_Responsavel:=_Botao_Responsavel)
-
-                                                                         End Sub, Fundo_Logo:=False)
-
             End Select
+
+            ' The waiting screen is hidden and the validation message
+            ' is shown anchored to the responsible field.
+            Modulo_Animacoes.Ocultar_Tela(Tela_Espera, callback:=Sub()
+
+                                                                     'Exibe Mensagem de Validação
+                                                                     Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Objeto_Responsavel:=_Botao_Responsavel)
+
+                                                                 End Sub, Fundo_Logo:=False)
+
 
         Catch ex As Exception
 
@@ -236,7 +236,7 @@ Partial Public Class Tela_Rel_Comissoes_Por_Venda
         ' Photos are searched only while the full layout "Busca_Completa_CliFor" is active.
         ' The handler is added to each new instance.
         AddHandler _Pesquisa_Cli_For.Alterou_Template, Sub(send, Nome_Template)
-                                                           _Pesquisa_Cli_For.Controlador.Pesquisar_Fotos = _Pesquisa_Cli_For.Layout_Inicial = "Busca_Completa_CliFor"
+                                                           _Pesquisa_Cli_For.Controlador.Pesquisar_Fotos = Nome_Template = "Busca_Completa_CliFor"
                                                        End Sub
 
         ' The same rule is applied once for the starting layout, before any template change.
@@ -356,7 +356,7 @@ Partial Public Class Tela_Rel_Comissoes_Por_Venda
              Nothing)
 
         AddHandler _Pesquisa_Funcionarios.Alterou_Template, Sub(send, Nome_Template)
-                                                                _Pesquisa_Funcionarios.Controlador.Pesquisar_Fotos = _Pesquisa_Funcionarios.Layout_Inicial = "Busca_Completa_Funcionarios"
+                                                                _Pesquisa_Funcionarios.Controlador.Pesquisar_Fotos = Nome_Template = "Busca_Completa_Funcionarios"
                                                             End Sub
 
 

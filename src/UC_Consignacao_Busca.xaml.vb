@@ -75,7 +75,7 @@ Public Class ConsignmentSearch
         _Pesquisa_Fornecedor_Cliente = New Tela_Busca_Simples(Of S9DbContext, Cli_For, Cli_For_Movimento, Classe_Cli_For, Tela_Cli_For)(Rotulo, New String() {"Busca_Simples_CliFor", "Busca_Media_CliFor", "Busca_Completa_CliFor"}, "Estilo_Expander_Busca_Movimento", "Estilo_Borda_Externa_Movimento", "Nome", New CustomerSupplierSearchFilterView, Nothing, Nothing, False, False, Nothing, "", "Últimos Acessados", Nothing, True, Nothing, False, S9_Ambiente.Ambiente.Versao_Shop.Padrao, New Classe_Cli_For(False, True, If(Tela_Pai.Controlador.Entrada_Saida = S9_Ambiente.Enumerador.Tipos_Operacao.Saida, "Acerto_Consignacao_Saida", "Acerto_Consignacao_Entrada")), Nothing, Nothing, "", Nothing)
         ' Photo search is on only while the layout is "Busca_Completa_CliFor". It is re-evaluated
         ' on each template change.
-        AddHandler _Pesquisa_Fornecedor_Cliente.Alterou_Template, Sub() _Pesquisa_Fornecedor_Cliente.Controlador.Pesquisar_Fotos = _Pesquisa_Fornecedor_Cliente.Layout_Inicial = "Busca_Completa_CliFor"
+        AddHandler _Pesquisa_Fornecedor_Cliente.Alterou_Template, Sub(send, Nome_Template) _Pesquisa_Fornecedor_Cliente.Controlador.Pesquisar_Fotos = Nome_Template = "Busca_Completa_CliFor"
         ' The dialog is never smaller than this control's current rendered size.
         _Pesquisa_Fornecedor_Cliente.MinHeight = Me.ActualHeight
         _Pesquisa_Fornecedor_Cliente.MinWidth = Me.ActualWidth
