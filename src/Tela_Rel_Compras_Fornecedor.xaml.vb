@@ -106,6 +106,8 @@ Partial Public Class Tela_Rel_Compras_Fornecedor
             Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", ex.Message,
                 Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, Os_Controles, Nothing, "", TextAlignment.Center, False, True, False)
         Catch ex As Exception
+            Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", ex.Message,
+                Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, Nothing, Nothing, "", TextAlignment.Center, False, True, False)
         End Try
     End Sub
 
