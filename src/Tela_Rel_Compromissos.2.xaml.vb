@@ -64,9 +64,10 @@ Partial Public Class Tela_Rel_Compromissos
             End With
             Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Exception
-            ' This handler stays last so it cannot capture the validation types above. It only
-            ' hides the wait screen.
+            ' This handler stays last so it cannot capture the validation types above. It hides
+            ' the wait screen and shows the error message.
             Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 End Class
