@@ -47,9 +47,11 @@ Public Class Tela_Rel_Compromissos
 
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", e.Exception.Message, nothing, nothing, false, "", Tamanhos_Dialogo_Modal.Dialogo_Pequeno, Nothing, Nothing, AddressOf MoveFocusNext, "", TextAlignment.Center, False, True, False)
 
+            Return
+
         End if
 
-        ' This runs whether or not the search raised an exception. ShowScreenAsync is passed as
+        ' This runs only when the search raised no exception. ShowScreenAsync is passed as
         ' the callback for the wait screen.
         Exibir_Tela(Tela_Espera, Tela_Raiz, Tela_Em_Si, False, 300, 0, True, AddressOf ShowScreenAsync, Nothing, True, Nothing)
 
