@@ -47,7 +47,7 @@ Partial Public Class Tela_Rel_Conta_Cliente
                         _Tab_Index = _UC_Rel_Conta_Cliente
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Campo_Incorreto
             With ex
                 ' Nome_Campo must match the controller's string exactly; an unknown name marks
@@ -58,10 +58,11 @@ Partial Public Class Tela_Rel_Conta_Cliente
                         _UC_Rel_Conta_Cliente.Data_Ate.Mensagem_Erro = ex.Message
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Exception
-            ' Any other failure only hides the wait screen.
+            ' Any other failure hides the wait screen and shows the error to the user.
             Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 End Class
