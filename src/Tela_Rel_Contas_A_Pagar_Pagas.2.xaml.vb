@@ -45,7 +45,7 @@ Partial Public Class Tela_Rel_Contas_A_Pagar_Pagas
                         Data_Ate.Mensagem_Erro = ex.Message
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Campo_Corporate
             With ex
                 Select Case ex.Nome_Campo
@@ -62,7 +62,7 @@ Partial Public Class Tela_Rel_Contas_A_Pagar_Pagas
                         Cbo_Tipo_Relatorio.Mensagem_Erro = ex.Message
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Campo_Incorreto
             With ex
                 Select Case ex.Nome_Campo
@@ -73,10 +73,11 @@ Partial Public Class Tela_Rel_Contas_A_Pagar_Pagas
                         Filial.Mensagem_Erro = ex.Message
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Exception
-            ' Any other failure only hides the wait screen.
+            ' Any other failure hides the wait screen and shows the error message.
             Modulo_Animacoes.Ocultar_Tela(Tela_Espera)
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
