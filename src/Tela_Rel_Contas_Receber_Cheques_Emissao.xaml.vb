@@ -108,6 +108,7 @@ Public Class Tela_Rel_Contas_Receber_Cheques_Emissao
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", e.Exception.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio,
                            Nothing, Nothing, Sub() MoveFocus(New TraversalRequest(FocusNavigationDirection.Next)),
                            "", TextAlignment.Center, False, True, False)
+            btn_Imprimir.IsEnabled = True
             Exit Sub
         End If
 
