@@ -51,7 +51,7 @@ Partial Public Class Tela_Rel_Contas_Receber_Cobranca
                 End Select
             End With
             ' The hide is synchronous because Await is not allowed in a Catch block.
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Campo_Incorreto
             With ex
                 ' Only the final date is reported as incorrect.
@@ -61,10 +61,11 @@ Partial Public Class Tela_Rel_Contas_Receber_Cobranca
                         _UC_Contas_Receber_Cobranca.Data_Ate.Mensagem_Erro = ex.Message
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Exception
-            ' Any other failure only hides the wait screen.
+            ' Any other failure hides the wait screen and shows the error message.
             Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
