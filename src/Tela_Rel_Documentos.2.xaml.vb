@@ -62,7 +62,7 @@ Partial Public Class Tela_Rel_Documentos
                         _Tab_Index = _UC_Rel_Documentos
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Campo_Incorreto
             With ex
                 Select Case ex.Nome_Campo
@@ -71,10 +71,11 @@ Partial Public Class Tela_Rel_Documentos
                         _UC_Rel_Documentos.Dt_Final.Mensagem_Erro = ex.Message
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Exception
-            ' Any other failure only hides the wait screen.
+            ' Any other failure hides the wait screen and shows the error message.
             Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 End Class
