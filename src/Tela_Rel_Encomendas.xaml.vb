@@ -423,7 +423,7 @@ Tela_ProdServ)
 
 #Region "Fechar Tela"
 
-    Private Sub _Pesquisa_Fornecedor_Terminou_Pesquisa(Cancelado As Boolean, Entidade_Selecionada As S9_Classe_Dados.Cli_For) Handles _Pesquisa_Fornecedor.Terminou_Pesquisa
+    Private Sub _Pesquisa_Fornecedor_Terminou_Pesquisa(Cancelado As Boolean, Entidade_Selecionada As S9_Classe_Dados.Cli_For_Movimento) Handles _Pesquisa_Fornecedor.Terminou_Pesquisa
 
         S9_Funcoes.Modulo_Animacoes.Animar_Altura(Me, Me.ActualHeight, Tela_Raiz.MinHeight, Nothing, Tempo, 0, Sub()
                                                                                                                     Me.Height = Tela_Raiz.MinHeight
