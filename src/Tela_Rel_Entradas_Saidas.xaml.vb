@@ -61,9 +61,10 @@ Public Class Tela_Rel_Entradas_Saidas
         DataContext = Me.Controlador
 #End Region
 
-        ' The field initializer's instance is replaced by the one the slider actually hosts, so
+        ' The field initializers' instances are replaced by the ones the slider actually hosts, so
         ' the error messages set in btnImprimir_Click appear on the fields the user sees.
         _UC_Movimentos_Saida_Entrada_Rel = Slider_Menu.Retorna_UserControl(Of UC_Rel_Entradas_Saidas_Geral)()
+        _UC_Movimentos_Saida_Entrada_Avancado = Slider_Menu.Retorna_UserControl(Of UC_Rel_Entradas_Saidas_Avancado)()
 
     End Sub
 
