@@ -225,12 +225,14 @@ Partial Public Class Tela_Rel_Estatistica_Orcamentos : Inherits JaltaRioTela_Aco
         If Not e.Exception Is Nothing Then
 
             Modulo_Animacoes.Ocultar_Tela(Tela_Espera, 300, 0, True, Sub()
+                                                                         Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", e.Exception.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Nothing, Nothing, "", TextAlignment.Center, False, True, False)
                                                                          btnImprimir.IsEnabled = True
                                                                      End Sub, False, Nothing)
+            Exit Sub
 
         End If
 
-        ' This call is outside the If, so it runs whether or not e.Exception is set. The
+        ' This call runs only when e.Exception is not set. The
         ' report opens only after the wait screen is hidden.
         Modulo_Animacoes.Ocultar_Tela(Tela_Espera, 300, 0, True, Sub()
                                                                      Controlador.Abrir_Relatorio()
