@@ -58,8 +58,10 @@ Partial Public Class Tela_Rel_Estoque_Vendas_Grade
             Select Case ex_Validacao.Nome_Campo
                 Case "Tamanho"
                     Lista_Invalido = Me._UC_Rel_Estoque_Venda_Grade.Lista_Tamanhos
+                    Invalido = ex_Validacao.Message
                 Case "Cores"
                     Lista_Invalido = Me._UC_Rel_Estoque_Venda_Grade.Lista_Cores
+                    Invalido = ex_Validacao.Message
                 Case "Data Inicial"
                     Me._UC_Rel_Estoque_Venda_Grade.Dtp_Inicio.Mensagem_Erro = ex_Validacao.Message
                     Lista_Invalido = Me._UC_Rel_Estoque_Venda_Grade.Dtp_Inicio
@@ -84,7 +86,7 @@ Partial Public Class Tela_Rel_Estoque_Vendas_Grade
         ' Reached on success and after every caught error, since each Catch ends normally.
         Await Modulo_Animacoes.Ocultar_TelaAsync(_Espera, Delay_Animacao:=0, Animacao_Drop:=False)
 
-        ' Invalido is set only for out-of-range values, so only that case reaches this dialog.
+        ' Invalido is set for out-of-range values and for blank size or color lists, so only those cases reach this dialog.
         If Invalido IsNot Nothing Then
             Await Dialogo.ExibirAsync(Tela_Raiz, Tela_Em_Si, "Atenção", Invalido, Tamanho:=Tamanhos_Dialogo_Modal.Medio, Controle_Foco_Ao_Concluir:=Lista_Invalido)
         End If
