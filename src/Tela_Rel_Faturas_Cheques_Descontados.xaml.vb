@@ -266,6 +266,7 @@ Public Class Tela_Rel_Faturas_Cheques_Descontados
         If Not Ambiente.Seguranca.Habilita_Corporate Then
             Dim Alerta As New Dialogo(Tela_Raiz, Tela_Em_Si, "Atenção", "Este relatório é exclusivo das versões Corporate / Corporate Plus.",
                                       Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Text_Filial, False, "", True, False)
+            Me.btnImprimir.IsEnabled = True
             Exit Sub
         End If
         ' The wait screen is hidden either in a catch block below or in
