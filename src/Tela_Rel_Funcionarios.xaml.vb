@@ -56,10 +56,12 @@ Partial Public Class Tela_Rel_Funcionarios
             Controlador.Pesquisar_Funcionarios()
         Catch ex As Exception
             Console.WriteLine("Erro: " & ex.Message)
+            MessageBox.Show("Erro: " & ex.Message)
+            Exit Sub
         End Try
 
-        ' A failure in Pesquisar_Funcionarios is only written to the console, so the wait screen
-        ' and the log entry below still run after it.
+        ' A failure in Pesquisar_Funcionarios is shown to the user and ends the handler, so the
+        ' wait screen and the log entry below run only after a successful search.
         S9_Funcoes.Modulo_Animacoes.Exibir_Tela(Tela_Espera, Tela_Raiz, Tela_Em_Si, False, 300, 0, True, _
                                            AddressOf ScheduleReportOpen, Nothing, True, Nothing)
 
