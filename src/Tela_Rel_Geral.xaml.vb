@@ -83,7 +83,8 @@ Public Class Tela_Rel_Geral
 
     Private Sub btnImprimir_Click() Handles btnImprimir.Click
         Dim Seleciona As String
-        ' This throws if no report type is selected, because Codigo is read from Nothing.
+        ' Nothing is printed while no report type is selected.
+        If cboCadastro.SelectedItem Is Nothing Then Exit Sub
         Seleciona = CType(cboCadastro.SelectedItem, JaltaRio_Funcoes.Enum_Combo).Codigo.ToString()
         ' Without the Corporate license, the six types checked below show a warning and stop.
         ' Any other type jumps to LABEL and prints.
