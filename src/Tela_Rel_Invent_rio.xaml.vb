@@ -126,7 +126,7 @@ Partial Public Class Tela_Rel_Inventário
             HelpRetroactivePopup = New Ajuda_Rel_Inventario_Retroativo
             HelpRetroactivePopup.Mostrar(
                 Me,
-                B_Ajuda_Rel_Inventario,
+                B_Ajuda_Rel_Inventario_Retroativo,
                 Nothing)
         End If
     End Sub
