@@ -53,7 +53,7 @@ Partial Public Class Tela_Rel_Lancamentos_Cheques
                         _Tab_Index = _UC_Rel_Lancamentos_Cheque
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Campo_Corporate
             ' Branch errors go to Filial, which is on the same tab as the dates.
             With ex
@@ -64,7 +64,7 @@ Partial Public Class Tela_Rel_Lancamentos_Cheques
                         _Tab_Index = _UC_Rel_Lancamentos_Cheque
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Campo_Incorreto
             With ex
                 Select Case ex.Nome_Campo
@@ -73,11 +73,12 @@ Partial Public Class Tela_Rel_Lancamentos_Cheques
                         _UC_Rel_Lancamentos_Cheque.Data_Ate.Mensagem_Erro = ex.Message
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Exception
-            ' Catch clauses are tested in order, so this one stays last. It only hides the wait
-            ' screen.
+            ' Catch clauses are tested in order, so this one stays last. It hides the wait
+            ' screen and shows the error message.
             Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 End Class
