@@ -63,7 +63,7 @@ Partial Public Class Tela_Rel_Livro_Ponto
         InitializeComponent()
 
         ' Bindings on the screen resolve against the report controller.
-        DataContext = Controlador()
+        DataContext = Controlador
 
     End Sub
 
