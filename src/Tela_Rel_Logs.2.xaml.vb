@@ -47,7 +47,7 @@ Partial Public Class Tela_Rel_Logs
                         _Tab_Index = _UC_Logs
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Campo_Corporate
             With ex
                 Select Case ex.Nome_Campo
@@ -77,10 +77,11 @@ Partial Public Class Tela_Rel_Logs
 
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Exception
-            ' Any other failure only hides the wait screen; no message reaches the user.
+            ' Any other failure hides the wait screen and shows its message to the user.
             Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 End Class
