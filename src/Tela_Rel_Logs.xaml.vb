@@ -381,7 +381,7 @@ Partial Public Class Tela_Rel_Logs
 
             Ajuda_Filial = New UC_Ajuda_Rel_Contas_Filial()
 
-            Ajuda_Filial.Mostrar(Me, Me.B_Ajuda_Filial, Nothing)
+            Ajuda_Filial.Mostrar(Me, If(sender Is Me.B_Ajuda_Filial_V2, Me.B_Ajuda_Filial_V2, Me.B_Ajuda_Filial), Nothing)
 
         End If
 
