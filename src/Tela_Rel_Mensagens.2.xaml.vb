@@ -70,6 +70,7 @@ Partial Public Class Tela_Rel_Mensagens
             ' Await cannot appear in a Catch block, so every handler here uses the synchronous
             ' hide.
             Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 End Class
