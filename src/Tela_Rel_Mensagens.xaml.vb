@@ -327,8 +327,12 @@ Public Class Tela_Rel_Mensagens : Inherits JaltaRioTela_Acoplavel
     Private Sub Dtp_E_Data_Selecionada_Changed(sender As Object, e As RoutedEventArgs) Handles Dtp_E.Data_Selecionada_Changed
 
         'Limpando as mensagens quando digitar
-        If Not String.IsNullOrEmpty(Dtp_Entre.Mensagem_Erro) Then
+        If Not String.IsNullOrEmpty(Dtp_E.Mensagem_Erro) Then
             'Atribuindo nada as mensagens e escondendo o campo:
+            Dtp_E.Mensagem_Erro = ""
+            Dtp_E.Mensagem_Atencao = ""
+        End If
+        If Not String.IsNullOrEmpty(Dtp_Entre.Mensagem_Erro) Then
             Dtp_Entre.Mensagem_Erro = ""
             Dtp_Entre.Mensagem_Atencao = ""
         End If
