@@ -254,6 +254,7 @@ Public Class Tela_Rel_Metas_Vendas
                                                                                         Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, btnImprimir,
                                                                                         Nothing, "", TextAlignment.Center, False, True, False)
                                                                      End Sub, False, Nothing)
+            Exit Sub
         End If
 
         Modulo_Animacoes.Ocultar_Tela(Tela_Espera, 300, 0, True, Sub()
