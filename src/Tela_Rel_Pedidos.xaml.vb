@@ -230,7 +230,9 @@ Public Class Tela_Rel_Pedidos
                                    ' opened and focus returns to btnImprimir through the dialog.
                                    If QueryArgs.Exception IsNot Nothing Then
 
-                                       Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", QueryArgs.Exception.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Grande, Nothing, btnImprimir, Nothing, "", TextAlignment.Center, False, True, False)
+                                       Ocultar_Tela(Tela_Espera_Circular, 300, 0, True, Sub()
+                                                                                            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", QueryArgs.Exception.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Grande, Nothing, btnImprimir, Nothing, "", TextAlignment.Center, False, True, False)
+                                                                                        End Sub, False, Nothing)
 
                                        Exit Sub
                                    End If
