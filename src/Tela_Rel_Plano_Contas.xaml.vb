@@ -65,8 +65,6 @@ Public Class Tela_Rel_Plano_Contas
                 e.Handled = False
         End Select
 
-        e.Handled = False
-
     End Sub
 
 #End Region
