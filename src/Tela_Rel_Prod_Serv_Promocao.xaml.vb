@@ -85,8 +85,6 @@ Public Class Tela_Rel_Prod_Serv_Promocao
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Erro", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Small, Nothing, Controle_Foco, Nothing, "", TextAlignment.Center, False, True, False)
         End Try
 
-        Modulo_Animacoes.Exibir_Tela(Tela_Espera, Tela_Raiz, Tela_Em_Si, False, 100, 0, True, Nothing, Nothing, True, Nothing)
-
     End Sub
 
     Private Sub Tela_Rel_Prod_Serv_Promocao_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Input.KeyEventArgs) Handles Me.KeyDown
