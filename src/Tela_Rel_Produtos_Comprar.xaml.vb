@@ -112,9 +112,11 @@ Partial Public Class Tela_Rel_Produtos_Comprar
 
         Catch ex As Exception
 
-            ' Other failures show no message; they only hide the animation and return focus to the
+            ' Other failures show the exception message, hide the animation and return focus to the
             ' print button.
             Ocultar_Tela(Tela_Espera, 300, 0, True, New Animacoes.Opacidade_CallBack(Sub() Ctl.Focus()), False, Nothing)
+
+            MessageBox.Show(ex.Message)
 
         End Try
 
