@@ -50,8 +50,8 @@ Public Class Tela_Rel_Produtos_Comprar_Demanda
         Try
             Await _Controlador.Imprimir_Relatorio(NOME_RELATORIO_SELECIONADO, Classe_Global_Relatorios_Especificos)
 
-        Catch
-            Throw
+        Catch ex As Exception
+            System.Windows.MessageBox.Show(ex.Message)
         Finally
 
             ' The wait screen closes whether printing finishes or throws.
