@@ -89,7 +89,7 @@ Partial Public Class Tela_Rel_Prod_Serv
             End With
             ' Visual Basic does not allow Await inside a Catch block, so every handler uses the
             ' synchronous hide.
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, CallBack:=Sub() Slider_Menu.Seleciona_UserControl(CObj(_Tab_Index), _Ctrl_Focado))
         Catch ex As Campo_Incorreto
             _Ctrl_Focado = Me
             With ex
@@ -99,7 +99,7 @@ Partial Public Class Tela_Rel_Prod_Serv
                         _Ctrl_Focado = _UC_Rel_Prod_Serv_Avancado.Prod_Serv_Dt_Final
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, CallBack:=Sub() Slider_Menu.Seleciona_UserControl(CObj(_Tab_Index), _Ctrl_Focado))
         Catch ex As Campo_Corporate
             With ex
                 Select Case ex.Nome_Campo
@@ -108,12 +108,13 @@ Partial Public Class Tela_Rel_Prod_Serv
                         _UC_Rel_Prod_Serv_Geral.Cbo_Adicionais.Mensagem_Erro = ex.Message
                 End Select
             End With
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, CallBack:=Sub() Slider_Menu.Seleciona_UserControl(CObj(_Tab_Index), _Ctrl_Focado))
         Catch ex As Exception
             ' Catch clauses are tested in order, so this one must stay last or it would take the
-            ' validation types above. Any other error only hides the wait screen and shows no
+            ' validation types above. Any other error hides the wait screen and shows its
             ' message.
             Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 End Class
