@@ -71,8 +71,9 @@ Partial Public Class Tela_Rel_Saldos_Contas
             End With
             Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, Foco:=_Ctrl_Focado)
         Catch ex As Exception
-            ' Any other failure only hides the wait screen.
+            ' Any other failure hides the wait screen and shows the error message.
             Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 End Class
