@@ -122,7 +122,10 @@ Partial Public Class Tela_Rel_Varias_Filiais
         e.Handled = True
 
         If e.Exception IsNot Nothing Then
-            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera)
+            Modulo_Animacoes.Ocultar_Tela(_Tela_Espera, 300, 0, True, Sub()
+                                                                      Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Erro", e.Exception.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, btnImprimir, Nothing, "", TextAlignment.Center, False, True, False)
+                                                                  End Sub, False, Nothing)
+            Exit Sub
         End If
 
         Modulo_Animacoes.Exibir_Tela(_Tela_Espera, Tela_Raiz, Tela_Em_Si, False, 300, 0, True, AddressOf StartAsyncDisplay, Nothing, True, Nothing)
