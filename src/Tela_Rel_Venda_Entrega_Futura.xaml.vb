@@ -169,6 +169,8 @@ Public Class Tela_Rel_Venda_Entrega_Futura
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", e.Exception.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, Nothing,
                            Sub() Me.MoveFocus(New TraversalRequest(FocusNavigationDirection.Next)), "", TextAlignment.Center, False, True, False)
 
+            B_Imprimir.IsEnabled = True
+
         Else
 
             Modulo_Animacoes.Exibir_Tela(Tela_Espera, Tela_Raiz, Tela_Em_Si, False, 300, 0, True, AddressOf ShowScreenAnimated, Nothing, True, Nothing)
