@@ -70,16 +70,18 @@ Partial Public Class Tela_Rel_Venda_Produtos_ABC : Inherits JaltaRioTela_Acoplav
     Private Sub Controlador_Pesquisa_Concluida() Handles Controlador.Pesquisa_Concluida
 
         ' The wait screen stays up for the whole call to Abrir_Relatorio and is hidden after
-        ' it returns.
+        ' it returns or throws.
         Modulo_Animacoes.Exibir_Tela(Tela_Espera, Tela_Raiz, Tela_Em_Si)
 
-        Dim a_Logo As String = ""
-        a_Logo = Ambiente.Filial_Atual.Instancia.Logotipo_Pequena
+        Try
+            Dim a_Logo As String = ""
+            a_Logo = Ambiente.Filial_Atual.Instancia.Logotipo_Pequena
 
-        Relatorio.Retorno_Foco = Me.btnImprimir
-        Me.Controlador.Abrir_Relatorio()
-
-        Modulo_Animacoes.Ocultar_Tela(Tela_Espera)
+            Relatorio.Retorno_Foco = Me.btnImprimir
+            Me.Controlador.Abrir_Relatorio()
+        Finally
+            Modulo_Animacoes.Ocultar_Tela(Tela_Espera)
+        End Try
 
     End Sub
 
