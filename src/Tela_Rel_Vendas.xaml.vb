@@ -241,6 +241,8 @@ Partial Public Class Tela_Rel_Vendas
             Ocultar_Tela(Tela_Espera, 300, 0, True, Sub() _
                                               Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", e.Exception.Message, Tipo:=S9_Funcoes.Tamanhos_Dialogo_Modal.Media), False, Nothing)
 
+            Return
+
         End If
 
         Exibir_Tela(Tela_Espera, Tela_Raiz, Tela_Em_Si, False, 300, 0, True, AddressOf ShowResultsAsync, Nothing, True, Nothing)
