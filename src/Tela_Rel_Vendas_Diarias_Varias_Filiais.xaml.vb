@@ -141,9 +141,10 @@ Partial Public Class Tela_Rel_Vendas_Diarias_Varias_Filiais
                 Exit Sub
             End If
 
-            _mensagem = Controlador.Adiciona_Filial(Entidades_Selecionadas(_Codigo).Codigo, _
+            _Retorno = Controlador.Adiciona_Filial(Entidades_Selecionadas(_Codigo).Codigo, _
                                                     Entidades_Selecionadas(_Codigo).Nome, _
                                                     Entidades_Selecionadas(_Codigo).Ordem)
+            If _Retorno <> "" Then _mensagem = If(_mensagem = "", _Retorno, _mensagem & vbCrLf & _Retorno)
 
         Next
 
@@ -239,6 +240,8 @@ Partial Public Class Tela_Rel_Vendas_Diarias_Varias_Filiais
 
         Catch ex As Excecoes.Validacao.Campo_Obrigatorio_Branco
 
+            Ocultar_Tela(_Tela_Espera)
+
             ' The match is by field name text. Any other name marks no field and leaves focus on
             ' the print button.
             Select Case ex.Nome_Campo
@@ -253,6 +256,7 @@ Partial Public Class Tela_Rel_Vendas_Diarias_Varias_Filiais
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message,,,,, Tamanhos_Dialogo_Modal.Media,, _Controle)
 
         Catch ex As Exception
+            Ocultar_Tela(_Tela_Espera)
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Erro",
                                       ex.Message,,,,, Tamanhos_Dialogo_Modal.Media,, _Controle)
         End Try
