@@ -133,12 +133,14 @@ Public Class Tela_Rel_Vendas_Varias_Filiais : Inherits JaltaRioControls.JaltaRio
                 Exit Sub
             End If
 
-            _Mensagem = Controlador.Adiciona_Filial(Entidades_Selecionadas(_Index).Codigo, Entidades_Selecionadas(_Index).Nome, Entidades_Selecionadas(_Index).Ordem)
+            Dim _Retorno As String = Controlador.Adiciona_Filial(Entidades_Selecionadas(_Index).Codigo, Entidades_Selecionadas(_Index).Nome, Entidades_Selecionadas(_Index).Ordem)
+
+            If _Retorno <> "" Then _Mensagem &= If(_Mensagem = "", "", vbCrLf) & _Retorno
 
         Next
 
-        ' _Mensagem holds only the result of the last Adiciona_Filial call, so this reports that
-        ' call alone.
+        ' _Mensagem holds the messages of every Adiciona_Filial call that failed, so this reports
+        ' all of them.
         If _Mensagem <> "" Then
 
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si,
