@@ -285,7 +285,7 @@ Public Class Tela_Rel_Vendas_De_Produtos_Por_Cliente
         Controlador.Detalhe_Produto.Valor_Detalhe = CType(Entidade_Selecionada, Prod_Serv).Nome
         Controlador.Detalhe_Produto.Valor_Salvar = CType(Entidade_Selecionada, Prod_Serv).Ordem
 
-        Controlador.Detalhe_Produto.Desabilita_Buscas = True
+        Controlador.Detalhe_Produto.Desabilita_Buscas = False
 
     End Sub
 
