@@ -76,8 +76,10 @@ Public Class Tela_Relatorio_Vendas_Por_Cliente
     Private Sub _Controlador_Pesquisa_Concluida(ByVal sender As Object, ByVal e As Pesquisa_ConcluidaEventArgs) Handles _Controlador.Pesquisa_Concluida
         e.Handled = True
         If Not e.Exception Is Nothing Then
-            ' When the search ends with an exception, no report opens and focus is not redirected.
+            ' When the search ends with an exception, no report opens and the error is shown with
+            ' focus returning to the print button.
             Ocultar_Tela(Tela_Espera, 300, 0, True, Sub()
+                                                        Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Erro", e.Exception.Message, , , , , , , btnImprimir)
                                                     End Sub)
         Else
             Ocultar_Tela(Tela_Espera, 300, 0, True, Sub()
