@@ -44,7 +44,7 @@ Public Class Tela_Rotina_Inativar_Cliente
         Controlador.Detalhe_Filial_Cliente.Selecionar(Tela_Raiz, Tela_Em_Si, "Filiais - Busca", Filial_Ultima_Compra_Busca, Nothing, Filial_Busca.Text, , , , , , , , Filial_Busca)
     End Sub
     Private Sub Filial_Ultima_Compra_Busca_Clicou_Lupa(sender As Object, e As Clicou_LupaEventArgs) Handles Filial_Ultima_Compra_Busca.Clicou_Lupa
-        Controlador.Detalhe_Filial_Compra.Selecionar(Tela_Raiz, Tela_Em_Si, "Filiais - Busca", Data_Ultima_Compra, Nothing, Filial_Ultima_Compra_Busca.Text, , , , , , , , Filial_Busca)
+        Controlador.Detalhe_Filial_Compra.Selecionar(Tela_Raiz, Tela_Em_Si, "Filiais - Busca", Data_Ultima_Compra, Nothing, Filial_Ultima_Compra_Busca.Text, , , , , , , , Filial_Ultima_Compra_Busca)
     End Sub
 
     Private Sub B_Limpar_Click(sender As Object, e As RoutedEventArgs) Handles B_Limpar.Click
@@ -59,7 +59,11 @@ Public Class Tela_Rotina_Inativar_Cliente
     End Sub
 
     Private Async Sub Buscar()
-        Await Controlador.Busca_Clientes_Inativos()
+        Try
+            Await Controlador.Busca_Clientes_Inativos()
+        Catch ex As Exception
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message,,,,,,, B_Buscar)
+        End Try
     End Sub
 
     Private Sub B_Buscar_Click(sender As Object, e As RoutedEventArgs) Handles B_Buscar.Click
@@ -117,7 +121,7 @@ Public Class Tela_Rotina_Inativar_Cliente
 
 
             Case Key.F11
-                Controlador.Busca_Clientes_Inativos()
+                Buscar()
                 e.Handled = True
 
             Case Else
