@@ -171,11 +171,15 @@ Public Class Tela_Transferencia_Entre_Filiais
         If Controlador.Achou_Linha = False Then
             ' After the warning, focus goes to B_Novo.
             Dialogo_Modal.Mostrar("Atenção", "O registro não foi encontrado.", B_Novo, Nothing, Nothing, False, "OK", Tamanhos_Dialogo_Modal.Definir_Automaticamente)
+            _DChecker.Start()
+            _Editando = False
             Exit Sub
         End If
 
         'Seta foco
         Setar_Foco(Valor_Localizar)
+
+        _DChecker.Start()
 
         _Editando = False
 
@@ -348,7 +352,7 @@ Public Class Tela_Transferencia_Entre_Filiais
                              "Existem alterações não gravadas. Deseja sair assim mesmo?", False) Then
                 e.Cancelar = True
             End If
-            _confirmouFechamento = True
+            _confirmouFechamento = Not e.Cancelar
         Else
             ' An Ordem of 0 means the row was never saved, so there is no pending transfer to warn
             ' about.
@@ -359,12 +363,12 @@ Public Class Tela_Transferencia_Entre_Filiais
 
                     e.Cancelar = True
                 End If
-                _confirmouFechamento = True
+                _confirmouFechamento = Not e.Cancelar
             End If
         End If
 
         'Fecha o Checkout de Produtos caso esteja aberto
-        If Controlador.Controlador_Checkout IsNot Nothing Then Controlador.Controlador_Checkout.Fechou_Movimento(Controlador.Linha.Ordem)
+        If Not e.Cancelar AndAlso Controlador.Controlador_Checkout IsNot Nothing Then Controlador.Controlador_Checkout.Fechou_Movimento(Controlador.Linha.Ordem)
 
     End Sub
 
