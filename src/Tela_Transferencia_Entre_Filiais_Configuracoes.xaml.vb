@@ -68,11 +68,11 @@ Public Class Tela_Transferencia_Entre_Filiais_Configuracoes
             End Select
 
         Catch ex As Exception
+            Msg = ex.Message
             e.Ocorreu_Erro = True
         End Try
 
-        ' Only a blank required field sets Msg. Any other exception just flags the error and shows
-        ' no dialog here.
+        ' Any caught exception sets Msg, and its message is shown in the dialog below.
         If Msg IsNot String.Empty Then
             Exibir(_Tela_Pai.Tela_Raiz, Tela_Em_Si_Contagem_Configuracoes, "Atenção", Msg, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, Obj, Nothing, "", TextAlignment.Center, False, True, False)
         End If
