@@ -63,6 +63,7 @@ Public Class Tela_Contas_Bancarias_Configuracoes
             Controlador_Configuracoes.Gravar_Lista_Sync()
             _DC.Start()
         Catch ex As Exception
+            _DC.Pausado = False
             e.Ocorreu_Erro = True
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Alerta, Nothing, B_Gravar, Nothing, "", TextAlignment.Center, False, True, False)
         End Try

@@ -107,6 +107,9 @@ Public Class Tela_Transportadora_Configuracoes
 
         Catch ex As Exception
 
+            'Volta a acompanhar as alterações no DC
+            _DC.Pausado = False
+
             'Mostra mensagem
             e.Ocorreu_Erro = True
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Alerta, Nothing, B_Gravar, Nothing, "", TextAlignment.Center, False, True, False)
