@@ -292,7 +292,7 @@ Public Class Tela_Troca_Simplificada : Inherits UserControl
 
         Dim UC As New UC_Movimento_Troca_Simplificada_Alterar_Quantidade( _
             Me,
-            Linha, B_Editar_Preco_Unitario)
+            Linha, B_Editar_Quantidade)
 
         Modulo_Animacoes.Exibir_Tela(UC, Tela_Pai.Grid_Raiz, Tela_Pai.Grid_Em_Si)
     End Sub
