@@ -27,14 +27,20 @@ Public Class Tela_Ver_Impressao
         Prepara_Impressao()
     End Sub
 
+    Private Declare Function DeleteObject Lib "gdi32" (ByVal hObject As IntPtr) As Boolean
+
     Private Function GetBitmapSource(ByVal _image As System.Drawing.Bitmap) As BitmapSource
 
-
-        Return System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(
-            _image.GetHbitmap(),
-            IntPtr.Zero,
-            Int32Rect.Empty,
-            System.Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions)
+        Dim hBitmap As IntPtr = _image.GetHbitmap()
+        Try
+            Return System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(
+                hBitmap,
+                IntPtr.Zero,
+                Int32Rect.Empty,
+                System.Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions)
+        Finally
+            DeleteObject(hBitmap)
+        End Try
     End Function
 
     Public Shared Function BitmapSourceToBitmapImage(ByVal bitmapSource As BitmapSource) As BitmapImage
@@ -89,6 +95,7 @@ Public Class Tela_Ver_Impressao
                 Dim imageControl As System.Windows.Controls.Image
 
                 _bmSource = GetBitmapSource(img)
+                img.Dispose()
                 _bmImage = BitmapSourceToBitmapImage(_bmSource)
 
                 imageControl = New System.Windows.Controls.Image
