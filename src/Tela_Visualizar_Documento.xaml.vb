@@ -106,7 +106,7 @@ Public Class Tela_Visualizar_Documento : Inherits JaltaRioControls.JaltaRioTela_
         If LocalSave.ShowDialog <> Forms.DialogResult.Cancel Then
             ' An empty name is skipped without creating any file.
             If LocalSave.FileName <> String.Empty Then
-                Dim stream As FileStream
+                Dim stream As FileStream = Nothing
                 Try
                     stream = New FileStream(LocalSave.FileName, FileMode.Create)
 
@@ -121,6 +121,7 @@ Public Class Tela_Visualizar_Documento : Inherits JaltaRioControls.JaltaRioTela_
                     Exibir(Me.Tela_Raiz_Visualizar_Documentos, Me.Tela_Em_Si_Visualizar_Documentos, "Atenção", "Arquivo gerado com sucesso.", Nothing, Nothing, False, "", S9_Funcoes.Tamanhos_Dialogo_Modal.Media, Nothing, Me.B_Gravar_Arquivo, AddressOf Join_Parte2, "", System.Windows.TextAlignment.Center, False, True, False)
 
                 Catch ex As Exception
+                    If stream IsNot Nothing Then stream.Close()
                     Exibir(Me.Tela_Raiz_Visualizar_Documentos, Me.Tela_Em_Si_Visualizar_Documentos, "Atenção", "Não foi possível gerar o arquivo.", Nothing, Nothing, False, "", S9_Funcoes.Tamanhos_Dialogo_Modal.Media, Nothing, Me.B_Gravar_Arquivo, AddressOf Join_Parte3, "", System.Windows.TextAlignment.Center, False, True, False)
                 End Try
             End If
