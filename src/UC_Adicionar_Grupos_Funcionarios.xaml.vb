@@ -257,7 +257,8 @@ Public Class AdicionarGruposFuncionariosControl
                                           Dim _Lista_Funcionarios = New ObservableCollection(Of FuncionariosBase)(ListBox_Ja_Adicionados_Funcionarios.SelectedItems.Cast(Of FuncionariosBase))
                                           _Controlador.Remover_Lista(_Lista_Funcionarios)
                                       End If
-                                      B_Gravar_Funcionarios.Focus()
+                                      Ocultar_Tela(_Espera_Funcionarios, 100,
+                                                   Retorno_CallBack:=Sub() B_Gravar_Funcionarios.Focus())
                                   End Sub)
 
 
