@@ -46,6 +46,8 @@ Public Class UC_CEP
 
         Me.InitializeComponent()
 
+        _Botao_Foco = Me.B_Selecionar_End
+
         ' Bindings in the XAML resolve against the controller; reading the property here also
         ' creates it with 100 results per page.
         Me.DataContext = Me.Controlador_Cep
