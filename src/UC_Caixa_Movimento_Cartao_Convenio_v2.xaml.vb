@@ -147,7 +147,7 @@ Public Class UC_Caixa_Movimento_Cartao_Convenio_v2
     ' A register lookup needs a branch first. Nothing and 0 both count as unset.
     If Tela_Pai.Controlador.Controlador_Aba_Cartao_Convenio.Detalhe_Filial.Valor_Salvar Is Nothing OrElse Tela_Pai.Controlador.Controlador_Aba_Cartao_Convenio.Detalhe_Filial.Valor_Salvar = 0 Then
       Filial_Cartao_Convenio.Mensagem_Erro = "O campo 'Filial' deve ser preenchido."
-      Call Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Em_Si, "Atenção", Filial_Cartao_Convenio.Mensagem_Erro, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, Filial_Cartao_Convenio, Nothing, "", TextAlignment.Center, False, True, False)
+      Call Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Atenção", Filial_Cartao_Convenio.Mensagem_Erro, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, Filial_Cartao_Convenio, Nothing, "", TextAlignment.Center, False, True, False)
       Exit Sub
     End If
 

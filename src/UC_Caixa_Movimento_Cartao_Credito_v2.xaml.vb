@@ -206,7 +206,7 @@ Public Class UC_Caixa_Movimento_Cartao_Credito_v2
             ' error after the dialog closes.
             Me.Filial_Cartao_Credito.Mensagem_Erro = "O campo 'Filial' deve ser preenchido."
 
-            Call Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Em_Si, "Atenção", Me.Filial_Cartao_Credito.Mensagem_Erro, , , , , Tamanhos_Dialogo_Modal.Um_Quarto, Nothing, Me.Filial_Cartao_Credito)
+            Call Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Atenção", Me.Filial_Cartao_Credito.Mensagem_Erro, , , , , Tamanhos_Dialogo_Modal.Um_Quarto, Nothing, Me.Filial_Cartao_Credito)
 
             Exit Sub
 
