@@ -148,6 +148,7 @@ Public Class UC_Calculo_Custo_Venda
     Private Sub UC_Calculo_Preco_Venda_Completo_Tabela_Loaded() Handles Me.Loaded
 
         'O handle nao funcionou no componente de baixo para o datagrid. Sei lá pq
+        Lista_Calc_Custo_Venda.RemoveHandler(UIElement.GotFocusEvent, New RoutedEventHandler(AddressOf DataGrid_SelectedCellsChanged))
         Lista_Calc_Custo_Venda.AddHandler(UIElement.GotFocusEvent, New RoutedEventHandler(AddressOf DataGrid_SelectedCellsChanged))
 
 
