@@ -75,7 +75,7 @@ Public Class UC_Cartoes_Geral
         ' Loading a record fills the fields, so the dirty checker is paused first to keep that
         ' from counting as a user edit.
         _Tela_Pai.DChecker.Pausado = True
-        _Tela_Pai.Editar(CInt(Codigo.Text), True, CInt(Codigo.Text), False)
+        _Tela_Pai.Editar(CLng(Codigo.Text), True, CLng(Codigo.Text), False)
 Trava:
     End Sub
 

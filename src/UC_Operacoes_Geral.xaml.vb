@@ -77,7 +77,7 @@ Partial Public Class UC_Operacoes_Geral
             End Select
         End If
 
-        _Tela_Pai.Editar(CInt(Codigo.Text), True, CInt(Codigo.Text), False)
+        _Tela_Pai.Editar(CLng(Codigo.Text), True, CLng(Codigo.Text), False)
 
     End Sub
 
