@@ -58,7 +58,7 @@ Public Class UC_Classes_Impostos_Busca_Menu_Fiscal
     Private Sub UC_Classes_Impostos_Busca_Menu_Fiscal_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         ' The menu is added on Loaded, when the enclosing search screen can be found in the visual
         ' tree.
-        Me.Grid_Host.Children.Add(Me.Menu_Fiscal)
+        If Not Me.Grid_Host.Children.Contains(Me.Menu_Fiscal) Then Me.Grid_Host.Children.Add(Me.Menu_Fiscal)
     End Sub
 #End Region
 
