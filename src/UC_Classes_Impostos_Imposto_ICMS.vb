@@ -195,11 +195,13 @@ Public Class UC_Classes_Impostos_Imposto_ICMS
             Modulo_Visibilidade.SetVisibilidade_Atual(Grid_Carga_Media, True, Windows.Visibility.Collapsed, Nothing)
 
             ' This runs after Prepara_ICMS_Substituicao has unchecked every substitution base. A
-            ' stored average-load selection therefore has to reselect the MVA base here, or no
-            ' base would remain selected.
+            ' stored load selection therefore has to reselect its base here (MVA for average load,
+            ' positive list for net load), or no base would remain selected.
             If Me.Combo_Carga_Media.SelectedValue IsNot Nothing Then
                 If Me.Combo_Carga_Media.SelectedValue = Ex_Enumeradores.Ler_Codigo(Situacao_Carga_Media_ICMS.Carga_Media) Then
                     Base_Substituicao_MVA.IsChecked = True
+                ElseIf Me.Combo_Carga_Media.SelectedValue = Ex_Enumeradores.Ler_Codigo(Situacao_Carga_Media_ICMS.Carga_Liquida) Then
+                    Base_Substituicao_Lista_Positiva.IsChecked = True
                 End If
             End If
         End If
@@ -416,8 +418,9 @@ Public Class UC_Classes_Impostos_Imposto_ICMS
         If Configuracao_Substituicao.Exibe_ICMS = True Then
             Modulo_Visibilidade.SetVisibilidade_Atual(Grid_ICMS_Substituicao, True, Windows.Visibility.Collapsed, Nothing)
             Calcula_ICMS_Substituicao.IsChecked = True
-            ' Turning on substitution also turns on subtraction of the normal tax.
-            Subtrair_ICMS_Normal.IsChecked = True
+            ' Turning on substitution also turns on subtraction of the normal tax, when normal
+            ' ICMS is checked.
+            Subtrair_ICMS_Normal.IsChecked = (Calcula_ICMS_Normal.IsChecked = True)
         Else
             Modulo_Visibilidade.SetVisibilidade_Atual(Grid_ICMS_Substituicao, False, Windows.Visibility.Collapsed, Nothing)
             Calcula_ICMS_Substituicao.IsChecked = False
