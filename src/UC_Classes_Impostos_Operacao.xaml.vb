@@ -43,6 +43,8 @@ Public Partial Class UC_Classes_Impostos_Operacao
 
     Dim Ajuda As Ajuda_Op_UF_CFOP
 
+    Dim Valor_Salvar_Ligado As Boolean
+
     Private Sub Todos_Checked_Unchecked(sender As Object, e As RoutedEventArgs) Handles UF_Todos.Checked, UF_Todos.Unchecked
         'Atualiza toda a classe
         Controlador.Controlador_Operacoes.UF_AC = UF_Todos.IsChecked
@@ -111,6 +113,8 @@ Public Partial Class UC_Classes_Impostos_Operacao
     ''' Any failed check disables them instead.
     ''' </summary>
     Private Sub Habilita_Impostos()
+        If Me.Tela_Pai Is Nothing Then Exit Sub
+
         If Me.Operacao_Nome.Text = "" Then
             Desabilita_Impostos()
             Exit Sub
@@ -186,9 +190,12 @@ Public Partial Class UC_Classes_Impostos_Operacao
     ''' data that was already bound when the step loaded.
     ''' </summary>
     Private Sub UC_Classes_Impostos_Operacao_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
-        AddHandler Me.Controlador.Controlador_Operacoes.Detalhe_Operacao.Valor_SalvarChanged, Sub()
-                                                                                                  Habilita_Impostos()
-                                                                                              End Sub
+        If Not Valor_Salvar_Ligado Then
+            AddHandler Me.Controlador.Controlador_Operacoes.Detalhe_Operacao.Valor_SalvarChanged, Sub()
+                                                                                                      Habilita_Impostos()
+                                                                                                  End Sub
+            Valor_Salvar_Ligado = True
+        End If
         Habilita_Impostos()
     End Sub
 
@@ -278,8 +285,8 @@ Public Partial Class UC_Classes_Impostos_Operacao
     End Sub
 
     ''' <summary>
-    ''' The receipt product name drives the ICMS product tab here. It is paired with the non-receipt
-    ''' service name.
+    ''' The ICMS product tab follows the non-receipt product name here as well. It is paired with the
+    ''' non-receipt service name.
     ''' </summary>
     Private Sub CFOP_Nome_Prod_Cupom_TextChanged(sender As Object, e As TextChangedEventArgs) Handles CFOP_Nome_Prod_Cupom.TextChanged
         Desabilita_Mensagens()
@@ -287,7 +294,7 @@ Public Partial Class UC_Classes_Impostos_Operacao
         Dim Prod As Boolean
         Dim Serv As Boolean
 
-        Prod = Me.CFOP_Nome_Prod_Cupom.Text <> ""
+        Prod = Me.CFOP_Nome_Prod.Text <> ""
         Serv = Me.CFOP_Nome_Serv.Text <> ""
 
         Tela_Pai.UC_Classes_Impostos_Imposto.Mostra_Esconde_Abas_Produtos(Prod, Serv)
@@ -319,8 +326,8 @@ Public Partial Class UC_Classes_Impostos_Operacao
     End Sub
 
     ''' <summary>
-    ''' The receipt service name alone decides the Outros_Impostos service tab. PIS/COFINS still
-    ''' uses either service name.
+    ''' The non-receipt service name alone decides the Outros_Impostos service tab, as in
+    ''' CFOP_Nome_Serv_TextChanged. PIS/COFINS still uses either service name.
     ''' </summary>
     Private Sub CFOP_Nome_Serv_Cupom_TextChanged(sender As Object, e As TextChangedEventArgs) Handles CFOP_Nome_Serv_Cupom.TextChanged
         Desabilita_Mensagens()
@@ -328,7 +335,7 @@ Public Partial Class UC_Classes_Impostos_Operacao
         Dim Prod As Boolean
         Dim Serv As Boolean
 
-        Serv = Me.CFOP_Nome_Serv_Cupom.Text <> ""
+        Serv = Me.CFOP_Nome_Serv.Text <> ""
 
         Tela_Pai.UC_Classes_Impostos_Outros_Impostos.Mostra_Esconde_Abas_Servico(Serv)
 
