@@ -189,6 +189,7 @@ Public Class UC_Cli_For_Altera_Vendedor
                                                        ' The update runs off the UI thread so the wait
                                                        ' indicator keeps animating. _Qtde_Alterar is
                                                        ' captured and filled there.
+                                                       Try
                                                        Await Task.Run(Sub()
                                                                           _Qtde_Alterar = _Tela_Pai.Controlador_Cli_For.Altera_Vendedor_Todos_Cli_For(_Vendedor_Atual, _Novo_Vendedor)
 
@@ -199,6 +200,10 @@ Public Class UC_Cli_For_Altera_Vendedor
                                                                                                                       Terminou_Alterar(_Qtde_Alterar)
                                                                                                                   End Sub)
                                                                       End Sub)
+                                                       Catch ex As Exception
+                                                           Tela_Raiz.Children.Remove(_Espera_Circular)
+                                                           Dialogo.Exibir(_Tela_Pai.Tela_Raiz, Tela_Em_Si, "Atenção", "Não foi possível alterar o vendedor: " & ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, B_Ok)
+                                                       End Try
                                                    End If
                                                End Sub
 
