@@ -115,7 +115,9 @@ Partial Public Class NewContactControl
         ' contacts are searched again for the parent's Ordem.
         Ocultar_Tela(Me, , , , Sub()
                                    If _Buscar_Ao_Sair Then
-                                       _Tela_Pai.DChecker.Pausado = True
+                                       If Not _Tela_Pai Is Nothing Then
+                                           _Tela_Pai.DChecker.Pausado = True
+                                       End If
                                        _Controlador_Cli_For.Controlador_Contatos.Pesquisar(_Controlador_Cli_For.Linha.Ordem, False)
                                    End If
 
@@ -174,8 +176,12 @@ Partial Public Class NewContactControl
 
         ' In offline mode, saving goes on only when the parent record's Alteracoes_Off_Line is
         ' nonzero.
-        If Banco_Dados.Base_OffLine AndAlso _Tela_Pai.Controlador_Cli_For.Linha.Alteracoes_Off_Line = 0 Then
-            Dialogo.Exibir(_Tela_Pai.Tela_Raiz, Tela_Em_Si, "Atenção", "Apenas novos cadastros de Clientes/Fornecedores serão exportados para a base online.", , , , , , , B_Novo)
+        If Banco_Dados.Base_OffLine AndAlso _Controlador_Cli_For.Linha.Alteracoes_Off_Line = 0 Then
+            If _Tela_Pai Is Nothing Then
+                Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", "Apenas novos cadastros de Clientes/Fornecedores serão exportados para a base online.", , , , , , , B_Novo)
+            Else
+                Dialogo.Exibir(_Tela_Pai.Tela_Raiz, Tela_Em_Si, "Atenção", "Apenas novos cadastros de Clientes/Fornecedores serão exportados para a base online.", , , , , , , B_Novo)
+            End If
             e.Ocorreu_Erro = True
             Exit Sub
         End If
@@ -283,7 +289,9 @@ Partial Public Class NewContactControl
     End Sub
 
     Private Sub _Dlg_Erro_Dialogo_Concluido(Dialogo As Dialogo, e As Dialogo_Concluido_EventArgs) Handles _Dlg_Erro.Dialogo_Concluido
-        CType(_Objeto_Foco, UIElement).Focus()
+        If Not _Objeto_Foco Is Nothing Then
+            CType(_Objeto_Foco, UIElement).Focus()
+        End If
     End Sub
 
     Private Sub Combo_Dia_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles Combo_Dia.SelectionChanged

@@ -448,7 +448,7 @@ Public Class NovoContatoEfetuadoControl
 
     Private Sub _Dlg_Erro_Dialogo_Concluido(Dialogo As Dialogo, e As Dialogo_Concluido_EventArgs) Handles _Dlg_Erro.Dialogo_Concluido
         ' Focuses the field named by the last required-field error.
-        DirectCast(_Objeto_Foco, UIElement).Focus()
+        If _Objeto_Foco IsNot Nothing Then DirectCast(_Objeto_Foco, UIElement).Focus()
     End Sub
 
     Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
