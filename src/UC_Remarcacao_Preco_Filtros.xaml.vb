@@ -36,9 +36,9 @@ Partial Public Class UC_Remarcacao_Preco_Filtros
 
 #Region " Metodos "
     Private Sub B_Ajuda_Gravar_Filtros_Preco_Remarcacao_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Ajuda_Gravar_Filtros_Preco_Remarcacao.MouseUp
-        ' The help popup is built anew when none exists or when its Situacao is Mostrando. In any
-        ' other state the click does nothing.
-        If Me.Popup_Ajuda_Filtros Is Nothing OrElse Me.Popup_Ajuda_Filtros.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Mostrando Then
+        ' The help popup is built anew when none exists or when its Situacao is no longer
+        ' Mostrando. While it shows, the click does nothing.
+        If Me.Popup_Ajuda_Filtros Is Nothing OrElse Me.Popup_Ajuda_Filtros.Situacao <> JaltaRioControls.JaltaRioPopup_Situacao.Mostrando Then
             Me.Popup_Ajuda_Filtros = New Ajuda_Gravar_Filtros_Preco_Remarcacao
             Popup_Ajuda_Filtros.Mostrar(Me, B_Ajuda_Gravar_Filtros_Preco_Remarcacao)
         End If
