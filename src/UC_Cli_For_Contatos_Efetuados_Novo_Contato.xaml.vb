@@ -158,8 +158,8 @@ Public Class NovoContatoEfetuadoControl
         _Buscando_Funcionario = True
 
         If Text_Funcionario.Text.Trim.Length = 0 OrElse Text_Funcionario.Text.Trim = "0" Then
-            _Controlador_Cli_For.Controlador_Efetuados.Linha.Ordem_Funcionario = 0
-            _Controlador_Cli_For.Controlador_Efetuados.Linha.Codigo_Funcionario = 0
+            Seta_Func(Nothing, "")
+            Return
         End If
 
         ' Text that is not numeric is replaced by 0 before CInt below, so the conversion does not
@@ -365,6 +365,7 @@ Public Class NovoContatoEfetuadoControl
         If Banco_Dados.Base_OffLine AndAlso _Tela_Pai.Controlador_Cli_For.Linha.Alteracoes_Off_Line = 0 Then
             Dialogo.Exibir(_Tela_Pai.Tela_Raiz, Tela_Em_Si, "Atenção", "Apenas novos cadastros de Clientes/Fornecedores serão exportados para a base online.", _
                            Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, B_Novo_Efetuado, Nothing, "", TextAlignment.Center, False, True, False)
+            B_Gravar_Efetuado.IsEnabled = True
             e.Ocorreu_Erro = True
             Return
         End If
@@ -378,6 +379,7 @@ Public Class NovoContatoEfetuadoControl
             If Inclusao = False AndAlso _Controlador_Cli_For.Controlador_Permissoes.ALTERAR_CONTATO_EFETUADO = False Then
                 Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", "O funcionário '" & Usuario_Atual.Instancia.Apelido & "' não tem permissão para alterar contato.", _
                                Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, B_Gravar_Efetuado, Nothing, "", TextAlignment.Center, False, True, False)
+                B_Gravar_Efetuado.IsEnabled = True
                 e.Ocorreu_Erro = True
                 Return
             End If
