@@ -47,6 +47,10 @@ Public Class UC_Cli_For_NFe
                                                  Tela_Pai.Controlador_Cli_For.Controlador_Documentos_Autorizados_XML.Gravar_Lista_Sync()
                                                  Util.Log.Log.Escrever(Util.Log.Enum.Modulo.Cadastros, Util.Log.Enum.Telas.Tela_CLiente_Fornecedor, Util.Log.Enum.Acao_BASICO.Excluiu, log)
                                              Catch ex As Exception
+                                                 Tela_Pai.Controlador_Cli_For.Controlador_Documentos_Autorizados_XML.Cancela_Alteracoes()
+                                                 For Each sp_xml_restaurar As Documentos_Autorizados_XML In Lista_Para_Remover
+                                                     Tela_Pai.Controlador_Cli_For.Controlador_Documentos_Autorizados_XML.Lista.Add(sp_xml_restaurar)
+                                                 Next
                                                  Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Atenção", "Erro ao remover o(s) pessoa(s) autorizada(s). " & vbCrLf & ex.Message, Nothing, Nothing, False, "", S9_Funcoes.Tamanhos_Dialogo_Modal.Pequeno, Nothing, Me.Button_Adiciona_Documento, Nothing, "", TextAlignment.Center, False, True, False)
                                              End Try
 

@@ -100,6 +100,11 @@ Public Class UC_Tela_Transportadora_NFe
 
         Catch ex As Exception
 
+            Tela_Pai.Controlador.Controlador_Documentos_Autorizados_XML.Cancela_Alteracoes()
+            For Each d_aut As Documentos_Autorizados_XML In Lista_Remove
+                Tela_Pai.Controlador.Controlador_Documentos_Autorizados_XML.Lista.Add(d_aut)
+            Next
+
             Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_em_Si, "Atenção",
                        "Erro ao remover o(s) documento(s) autorizado(s). " & vbNewLine & ex.Message,
                        Nothing, Nothing, False, "",
