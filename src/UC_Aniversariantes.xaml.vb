@@ -98,6 +98,7 @@ Public Class UC_Aniversariantes
         Dim _Visual_clicado As JaltaRioListBoxItem = Localiza_Visual_Parent(Of JaltaRioListBoxItem)(CType(e.OriginalSource, UIElement), Nothing)
 
         Dim _Visual As FrameworkElement = CType(_Visual_clicado, FrameworkElement)
+        If _Visual Is Nothing Then Exit Sub
 
         ' The clicked item's bound data is the Agenda entry whose Ordem is opened for editing
         ' below.

@@ -118,8 +118,10 @@ Public Class UC_Compromissos
     End Sub
 
     Private Sub Button_ListBox_Click(sender As Object, e As RoutedEventArgs)
-        Dim _Aviso = CType(Arvore_Visual.Localiza_Visual_Parent(Of JaltaRioListBoxItem)(
-                           CType(e.OriginalSource, UIElement), Nothing), FrameworkElement).DataContext
+        Dim _Item = CType(Arvore_Visual.Localiza_Visual_Parent(Of JaltaRioListBoxItem)(
+                           CType(e.OriginalSource, UIElement), Nothing), FrameworkElement)
+        If _Item Is Nothing Then Exit Sub
+        Dim _Aviso = _Item.DataContext
         ' An item with no bound data leaves before the rights check.
         If _Aviso Is Nothing Then Exit Sub
 

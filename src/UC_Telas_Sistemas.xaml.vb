@@ -133,7 +133,9 @@ Public Class UC_Telas_Sistemas
     End Sub
 
     Private Sub Button_ListBox_Click(sender As Object, e As RoutedEventArgs)
-        Dim Item As Log_Geral = Localiza_Visual_Parent(Of JaltaRioControls.JaltaRioListBoxItem)(CType(e.OriginalSource, UIElement)).DataContext
+        Dim Item_Lista = Localiza_Visual_Parent(Of JaltaRioControls.JaltaRioListBoxItem)(CType(e.OriginalSource, UIElement))
+        If Item_Lista Is Nothing Then Exit Sub
+        Dim Item As Log_Geral = Item_Lista.DataContext
         ' A click outside any entry yields no item and is ignored.
         If Item Is Nothing Then Exit Sub
 
