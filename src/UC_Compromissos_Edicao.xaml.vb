@@ -198,7 +198,7 @@ Partial Public Class UC_Compromissos_Edicao
 
     Private Sub B_Apagar_Func_Copia_Click(sender As Object, e As RoutedEventArgs) Handles B_Apagar_Func_Copia.Click
         If ListBox_Lista_Funcionarios_Para_Copia.SelectedItems.Count = 0 Then
-            Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "Selecione ao menos um funcionário para remover.", Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, B_Adicionar_Func_Copia, Nothing, "", TextAlignment.Center, False, True, False)
+            Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "Selecione ao menos um funcionário para remover.", Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, B_Apagar_Func_Copia, Nothing, "", TextAlignment.Center, False, True, False)
             Exit Sub
         End If
 
