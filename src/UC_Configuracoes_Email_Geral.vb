@@ -185,8 +185,9 @@ Partial Public Class UC_Configuracoes_Email_Geral
         ' Focus moves into the list so keystrokes go to Popup_Intellisense_KeyDown and not to the
         ' signature editor.
         Me.List_Observacao_Substituicao.Focus()
-        ' Needs at least one item in Lista_Observacao_Substituicao with its container already
-        ' generated. Index 0 is preselected so Enter works at once.
+        ' Needs at least one item in Lista_Observacao_Substituicao. UpdateLayout generates its
+        ' container first. Index 0 is preselected so Enter works at once.
+        Me.List_Observacao_Substituicao.UpdateLayout()
         DirectCast(Me.List_Observacao_Substituicao.ItemContainerGenerator.ContainerFromIndex(0), JaltaRioControls.JaltaRioListBoxItem).Focus()
         Keyboard.Focus(Me.List_Observacao_Substituicao.ItemContainerGenerator.ContainerFromIndex(0))
         Me.List_Observacao_Substituicao.SelectedIndex = 0

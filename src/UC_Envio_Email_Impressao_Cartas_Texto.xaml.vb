@@ -172,6 +172,7 @@ Public Class UC_Envio_Email_Impressao_Cartas_Texto
         Popup_Intellisense.PlacementRectangle = placementRect
         Popup_Intellisense.IsOpen = True
         List_Observacao_Substituicao.Focus()
+        List_Observacao_Substituicao.UpdateLayout()
         CType(List_Observacao_Substituicao.ItemContainerGenerator.ContainerFromIndex(0), JaltaRioListBoxItem).Focus()
         Keyboard.Focus(List_Observacao_Substituicao.ItemContainerGenerator.ContainerFromIndex(0))
         List_Observacao_Substituicao.SelectedIndex = 0
