@@ -131,7 +131,7 @@ Public Class ConsignmentSettingsScreen
                     Me.Slider_Menu.Seleciona_UserControl(Of UC_Consignacao_Configuracoes_Opcoes)()
             End Select
 
-            Exibir(Me.Tela_Pai.Tela_Raiz, Me.Tela_Pai.Tela_em_Si, "Atenção", ex.Message, , , , , Tamanhos_Dialogo_Modal.Medio, , B_Gravar)
+            Exibir(Me.Tela_Pai.Tela_Raiz, Me.Tela_Pai.Tela_em_Si, "Atenção", ex.Message, , , , , Tamanhos_Dialogo_Modal.Medio, , Control_Focus)
             ' Setting this flag tells B_Gravar that the save failed.
             e.Ocorreu_Erro = True
         Catch ex2 As Excecoes.Validacao.Campo_Incorreto
