@@ -170,9 +170,9 @@ Partial Public Class ConsignmentItemsControl
 
         Dim ESP As New Espera_Circular_Pequena
 
-        Carregar_Item_Lancamento_Atraves_Item_Selecionado()
-
         ESP.Mostrar()
+
+        Carregar_Item_Lancamento_Atraves_Item_Selecionado()
 
         ESP.Ocultar()
 
