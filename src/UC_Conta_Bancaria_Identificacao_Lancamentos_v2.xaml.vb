@@ -105,7 +105,7 @@ Partial Public Class UC_Conta_Bancaria_Identificacao_Lancamentos_v2
         Dim Arquivo = ""
         Dim Exportar As New System.Windows.Forms.SaveFileDialog With {.InitialDirectory = Ambiente.Sistema.StartUpPath, _
                 .FileName = Ambiente.Sistema.StartUpPath & "\" & "Lançamentos Bancários Encontrados" & ".xls", .Filter = "XLS (*.xls) | *.xls"}
-        If (Not CBool(Exportar.ShowDialog())) Then Return
+        If Exportar.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Return
 
         Arquivo = Exportar.FileName
 
