@@ -110,15 +110,19 @@ Public Class UC_Contagem_Produtos
             Dim Dialogo_Em_Andamento = S9_Funcoes.Dialogo_Em_Andamento.Exibir(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si)
             ' The zeroing and the log run off the UI thread so the progress dialog stays
             ' responsive. The lambda uses only the controller and the log, not controls.
-            Await Task.Run(Sub()
-                               Tela_Pai.Controlador_Contagem.Colocar_Zero_Para_Nao_Digitados(Enum_Tipo_Zerar_Estoque.Series)
-                               Dim mensagem = "Colocou 0 para Séries não digitadas, na contagem " & _Tela_Pai.Controlador_Contagem.Linha.Numero
+            Try
+                Await Task.Run(Sub()
+                                   Tela_Pai.Controlador_Contagem.Colocar_Zero_Para_Nao_Digitados(Enum_Tipo_Zerar_Estoque.Series)
+                                   Dim mensagem = "Colocou 0 para Séries não digitadas, na contagem " & _Tela_Pai.Controlador_Contagem.Linha.Numero
 
-                               Log.Log.Escrever(Log.Enum.Modulo._Estoque, Log.Enum.Telas.T0112_Contagem_Estoque, Log.Enum.Acao_INTERMEDIARIO.Alterar, mensagem)
-                           End Sub)
-            ' Runs after the Await, back on the UI thread. It reloads so the grid shows the new
-            ' zeros before the progress dialog closes.
-            Tela_Pai.Controlador_Contagem.Carregar()
+                                   Log.Log.Escrever(Log.Enum.Modulo._Estoque, Log.Enum.Telas.T0112_Contagem_Estoque, Log.Enum.Acao_INTERMEDIARIO.Alterar, mensagem)
+                               End Sub)
+                ' Runs after the Await, back on the UI thread. It reloads so the grid shows the new
+                ' zeros before the progress dialog closes.
+                Tela_Pai.Controlador_Contagem.Carregar()
+            Catch ex As Exception
+                Dialogo_Modal.Mostrar("Atenção", ex.Message, B_Colocar_Zero_Nao_Digitados_Serie)
+            End Try
             Dialogo_Em_Andamento.Fechar(Sub()
 
                                         End Sub)
@@ -130,13 +134,17 @@ Public Class UC_Contagem_Produtos
     Private Async Sub _Dialogo_Confirmar_Dialogo_Concluido_Lote(Dialogo As Dialogo, e As S9_Funcoes.Dialogo_Concluido_EventArgs) Handles _Dialogo_Confirmar_Lote.Dialogo_Concluido
         If e.Botao_Clicado = "Sim" Then
             Dim Dialogo_Em_Andamento = S9_Funcoes.Dialogo_Em_Andamento.Exibir(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si)
-            Await Task.Run(Sub()
-                               Tela_Pai.Controlador_Contagem.Colocar_Zero_Para_Nao_Digitados(Enum_Tipo_Zerar_Estoque.Lote)
-                               Dim mensagem = "Colocou 0 para lotes não digitados, na contagem " & _Tela_Pai.Controlador_Contagem.Linha.Numero
+            Try
+                Await Task.Run(Sub()
+                                   Tela_Pai.Controlador_Contagem.Colocar_Zero_Para_Nao_Digitados(Enum_Tipo_Zerar_Estoque.Lote)
+                                   Dim mensagem = "Colocou 0 para lotes não digitados, na contagem " & _Tela_Pai.Controlador_Contagem.Linha.Numero
 
-                               Log.Log.Escrever(Log.Enum.Modulo._Estoque, Log.Enum.Telas.T0112_Contagem_Estoque, Log.Enum.Acao_INTERMEDIARIO.Alterar, mensagem)
-                           End Sub)
-            Tela_Pai.Controlador_Contagem.Carregar()
+                                   Log.Log.Escrever(Log.Enum.Modulo._Estoque, Log.Enum.Telas.T0112_Contagem_Estoque, Log.Enum.Acao_INTERMEDIARIO.Alterar, mensagem)
+                               End Sub)
+                Tela_Pai.Controlador_Contagem.Carregar()
+            Catch ex As Exception
+                Dialogo_Modal.Mostrar("Atenção", ex.Message, B_Colocar_Zero_Nao_Digitados_Lote)
+            End Try
             Dialogo_Em_Andamento.Fechar(Sub()
 
                                         End Sub)
@@ -147,14 +155,18 @@ Public Class UC_Contagem_Produtos
     Private Async Sub _Dialogo_Confirmar_Dialogo_Concluido(Dialogo As Dialogo, e As S9_Funcoes.Dialogo_Concluido_EventArgs) Handles _Dialogo_Confirmar.Dialogo_Concluido
         If e.Botao_Clicado = "Sim" Then
             Dim Dialogo_Em_Andamento = S9_Funcoes.Dialogo_Em_Andamento.Exibir(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si)
-            Await Task.Run(Sub()
-                               Tela_Pai.Controlador_Contagem.Colocar_Zero_Para_Nao_Digitados()
+            Try
+                Await Task.Run(Sub()
+                                   Tela_Pai.Controlador_Contagem.Colocar_Zero_Para_Nao_Digitados()
 
-                               Dim mensagem = "Colocou 0 para não digitados, na contagem " & _Tela_Pai.Controlador_Contagem.Linha.Numero
+                                   Dim mensagem = "Colocou 0 para não digitados, na contagem " & _Tela_Pai.Controlador_Contagem.Linha.Numero
 
-                               Log.Log.Escrever(Log.Enum.Modulo._Estoque, Log.Enum.Telas.T0112_Contagem_Estoque, Log.Enum.Acao_INTERMEDIARIO.Alterar, mensagem)
-                           End Sub)
-            Tela_Pai.Controlador_Contagem.Carregar()
+                                   Log.Log.Escrever(Log.Enum.Modulo._Estoque, Log.Enum.Telas.T0112_Contagem_Estoque, Log.Enum.Acao_INTERMEDIARIO.Alterar, mensagem)
+                               End Sub)
+                Tela_Pai.Controlador_Contagem.Carregar()
+            Catch ex As Exception
+                Dialogo_Modal.Mostrar("Atenção", ex.Message, B_Colocar_Zero_Nao_Digitados)
+            End Try
             Dialogo_Em_Andamento.Fechar(Sub()
 
                                         End Sub)
