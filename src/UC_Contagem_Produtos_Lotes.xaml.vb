@@ -68,9 +68,12 @@ Public Class UC_Contagem_Produtos_Lotes
         Produto.Ordem = Contagem_Item.Ordem_Prod_Serv
 
         Controlador.Controlador_Contagem_Produtos.Parar_Erro = True
-        ''Carrega a quantidade
-        Controlador.Controlador_Contagem_Produtos.Carrega_Qtde_Teclado(Produto, Me.Dispatcher)
-        Controlador.Controlador_Contagem_Produtos.Parar_Erro = False
+        Try
+            ''Carrega a quantidade
+            Controlador.Controlador_Contagem_Produtos.Carrega_Qtde_Teclado(Produto, Me.Dispatcher)
+        Finally
+            Controlador.Controlador_Contagem_Produtos.Parar_Erro = False
+        End Try
 
         ' The entry fields are cleared only after a successful load. If the load throws, the typed
         ' lot, quantity and dates stay so the user can correct them.
