@@ -61,9 +61,12 @@ Public Class UC_Contagem_Produtos_Series
 
         ' Parar_Erro is True only for the duration of the quantity load below.
         Me.Controlador.Controlador_Contagem_Produtos.Parar_Erro = True
-        '--- Carrega Quantidade
-        Me.Controlador.Controlador_Contagem_Produtos.Carrega_Qtde_Teclado(Item_Saida_Tela, Me.Dispatcher, True)
-        Me.Controlador.Controlador_Contagem_Produtos.Parar_Erro = False
+        Try
+            '--- Carrega Quantidade
+            Me.Controlador.Controlador_Contagem_Produtos.Carrega_Qtde_Teclado(Item_Saida_Tela, Me.Dispatcher, True)
+        Finally
+            Me.Controlador.Controlador_Contagem_Produtos.Parar_Erro = False
+        End Try
         Me.Grid_Series.ScrollIntoView(Me.Grid_Series.Items(Me.Grid_Series.Items.Count - 1))
 
         ' Cleared after loading so the next serial starts from an empty box.
