@@ -191,8 +191,9 @@ Public Class UC_Contas_Consumo_Itens
                     Transfere_Dados(Tela_Pai.Controlador.Controlador_Itens.Linha, Item, {"Ordem"})
                 End If
 
-                Dim Mensagem_Log = "Alterou o item " & Item.Descricao &
-                    " no valor de " & Format(Item.Valor_Item, "#,##0.00") & " da conta de consumo com Número da Nota " &
+                Dim Linha_Item = CType(Me.Tela_Pai.Controlador.Controlador_Itens.Linha(), Contas_Consumo_Itens)
+                Dim Mensagem_Log = "Alterou o item " & Linha_Item.Descricao &
+                    " no valor de " & Format(Linha_Item.Valor_Item, "#,##0.00") & " da conta de consumo com Número da Nota " &
                     CType(Me.Tela_Pai.Controlador.Linha, Contas_Consumo).NF_Numero & " e Data de Emissao " & CType(Me.Tela_Pai.Controlador.Linha, Contas_Consumo).Data_Emissao
 
                 Log.Escrever(Enumeradores.Modulo.Contas_de_Consumo, Enumeradores.Telas.Contas_de_Consumo, Enumeradores.Acao_INTERMEDIARIO.UPDATE, Mensagem_Log)
