@@ -405,7 +405,7 @@ Public Class Tela_Cobranca_Manutencao
     End Sub
 
     Private Sub B_Ajuda_Importa_Passos_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Ajuda_Importa_Passos.MouseUp
-        Dim _Ajuda_Planilha As New Ajuda_Contas_Receber_Importa_Passos
+        Static _Ajuda_Planilha As Ajuda_Contas_Receber_Importa_Passos
         If _Ajuda_Planilha Is Nothing _
         OrElse _Ajuda_Planilha.Situacao = JaltaRioPopup_Situacao.Inativo Then
             _Ajuda_Planilha = New Ajuda_Contas_Receber_Importa_Passos

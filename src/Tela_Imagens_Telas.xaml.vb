@@ -56,8 +56,9 @@ Public Class Tela_Imagens_Telas
 
     End Sub
     Private Sub B_Ajuda_Ver_Telas_MouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles B_Ajuda_Ver_Telas.MouseUp
-        Dim x As New Ajuda_Ver_Telas
+        Static x As Ajuda_Ver_Telas
         If x Is Nothing OrElse x.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechado Then
+            x = New Ajuda_Ver_Telas
             x.Mostrar(Me, Me.B_Ajuda_Ver_Telas)
         End If
     End Sub

@@ -90,8 +90,7 @@ Partial Public Class UC_Contas_Receber_Lancamento_Cobranca_Info
     End Sub
 
     Private Sub B_Ajuda_Importa_Passos_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Ajuda_Importa_Passos.MouseUp
-        Dim TL_Ajuda As Ajuda_Contas_Receber_Importa_Passos
-        TL_Ajuda = New Ajuda_Contas_Receber_Importa_Passos
+        Static TL_Ajuda As Ajuda_Contas_Receber_Importa_Passos
 
         If (TL_Ajuda Is Nothing OrElse TL_Ajuda.Situacao = JaltaRioControls.JaltaRioPopup_Situacao.Fechado) Then
             TL_Ajuda = New Ajuda_Contas_Receber_Importa_Passos
