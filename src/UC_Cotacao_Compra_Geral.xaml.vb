@@ -238,10 +238,10 @@ Public Class PurchaseQuoteControl
             Produto_Busca.Mensagem_Atencao = ex.Message
             ' Marks that the typed code is an incomplete grid code.
             _Controle_Produto_Grade = True
-            _Desabilitar_Lost_Focus = True
             ' Esperando_Grade is True only from the up arrow path, which opens the colour/size
             ' grid instead of the warning.
             If Esperando_Grade Then
+                _Desabilitar_Lost_Focus = True
                 Tela_Grade()
             Else
                 Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Atenção", ex.Message,,,,, Tamanhos_Dialogo_Modal.Pequeno,, Produto_Busca)
