@@ -54,6 +54,7 @@ Public Class UC_Cotacao_Compra_Gerar_Pedido
             Next
 
 
+            Remover_Espera_Pai()
             Exit Sub
 
         Else
@@ -64,6 +65,7 @@ Public Class UC_Cotacao_Compra_Gerar_Pedido
             Next
 
 
+            Remover_Espera_Pai()
             Exit Sub
 
         End If
