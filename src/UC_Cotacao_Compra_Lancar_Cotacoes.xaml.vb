@@ -112,6 +112,11 @@ Partial Public Class UC_Cotacao_Compra_Lancar_Cotacoes
 
             Dim Linha_Selecionada As View_Movimento_Cotacao_Compra_Fornecedores = Lista_Fornecedor.SelectedItem()
 
+            If Linha_Selecionada Is Nothing Then
+                S9_Funcoes.Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Atenção", "Selecione um fornecedor para enviar o e-mail.", Nothing, Nothing, False, "", S9_Funcoes.Tamanhos_Dialogo_Modal.Medio,, Lista_Fornecedor)
+                Exit Sub
+            End If
+
             _Lista_Envio_Email.Add(Linha_Selecionada)
 
         End If
