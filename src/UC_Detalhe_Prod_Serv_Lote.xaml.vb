@@ -96,6 +96,8 @@ Public Class ProdServLoteDetail
             _Tela_Entrada = value
 
             RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("Tela_Entrada"))
+            ' Label_Quantidade depends on this value, so its change is raised too.
+            RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("Label_Quantidade"))
         End Set
     End Property
 
