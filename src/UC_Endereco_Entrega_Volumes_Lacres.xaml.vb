@@ -130,7 +130,7 @@ Public Class UC_Endereco_Entrega_Volumes_Lacres
             '->
             _DChecker.Start()
         Else
-            S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", "Registro não encontrado.", Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Normal, Nothing, Nothing, Nothing, "", TextAlignment.Center, False, True, False)
+            S9_Funcoes.Dialogo.Exibir(Grid_Raiz, Grid_Em_Si, "Atenção", "Registro não encontrado.", Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Normal, Nothing, Nothing, Nothing, "", TextAlignment.Center, False, True, False)
         End If
     End Sub
 
@@ -143,6 +143,9 @@ Public Class UC_Endereco_Entrega_Volumes_Lacres
 
         ' Unlike Novo, no weight defaults are copied here.
         Controlador.Linha.Ordem_Movimento = Tela_Pai.Controlador_Movimento_Entrega.Controlador_Movimento.Linha.Ordem
+
+        '->
+        _DChecker.Start()
 
         Call Text_Quantidade.Focus()
     End Sub
@@ -305,6 +308,10 @@ Public Class UC_Endereco_Entrega_Volumes_Lacres
 
     Private Sub B_Voltar_Click() Handles B_Voltar.Click
         If _DChecker.Confirma_Cancelar_Alteracoes(B_Voltar, "Existem alterações não gravadas. Deseja sair assim mesmo?", False) = False Then Exit Sub
+
+        '-> Desliga os eventos dos controladores compartilhados com a tela pai.
+        RemoveHandler _Controlador.Volumes_E_Lacres_Pesquisa_Concluida, AddressOf Volumes_Pesquisa_Concluida
+        RemoveHandler _Controlador_Lacres.Gravar_Lista_Concluido, AddressOf Lacres_Gravar_Lista_Concluido
 
         '->
         If _Gravou Then
