@@ -143,6 +143,7 @@ Public Class UC_Envio_Avulso_Envios_Avulsos_Dados
 
         Catch ex As Exception
 
+            e.Ocorreu_Erro = True
             Msg = ex.Message
 
         End Try
