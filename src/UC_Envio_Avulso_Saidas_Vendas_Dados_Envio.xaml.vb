@@ -84,8 +84,8 @@ Public Class UC_Envio_Avulso_Saidas_Vendas_Dados_Envio
             _DChecker.Container = Tela_Raiz
             _DChecker.Start()
 
-            ' Captured once; empty means the shipment had no number, so saving needs insert
-            ' rather than edit permission.
+            ' Captured on load and refreshed after each save; empty means the shipment had no
+            ' number, so saving needs insert rather than edit permission.
             Numero_Envio_Inicial = Me.Numero_Envio.Text
 
             MoveFocus(New Input.TraversalRequest(Input.FocusNavigationDirection.Next))
@@ -116,6 +116,8 @@ Public Class UC_Envio_Avulso_Saidas_Vendas_Dados_Envio
             ' Restarting takes the saved values as the new baseline, disabling Gravar and
             ' silencing the exit warning.
             _DChecker.Start()
+
+            Numero_Envio_Inicial = Me.Numero_Envio.Text
 
             Exit Sub
 
