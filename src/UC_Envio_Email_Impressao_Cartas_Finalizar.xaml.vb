@@ -93,14 +93,16 @@ Public Class UC_Envio_Email_Impressao_Cartas_Finalizar
             documentoFlow.PagePadding = New Thickness(100)
 
             Dim dlg = New System.Windows.Controls.PrintDialog()
-            Dim ps = New System.Printing.PrintServer
-            ' The queue is looked up by name on the local print server. A name it cannot resolve
-            ' throws, and that letter is counted as an error.
-            Dim pq = ps.GetPrintQueue(Tela_Pai.Controlador.Impressora_Selecionada)
+            Using ps = New System.Printing.PrintServer
+                ' The queue is looked up by name on the local print server. A name it cannot resolve
+                ' throws, and that letter is counted as an error.
+                Using pq = ps.GetPrintQueue(Tela_Pai.Controlador.Impressora_Selecionada)
 
-            dlg.PrintQueue = pq
+                    dlg.PrintQueue = pq
 
-            dlg.PrintDocument(CType(documentoFlow, System.Windows.Documents.IDocumentPaginatorSource).DocumentPaginator, "Impressão de Carta - " & Format(Now(), "dd/MM/yyyy hh:mm:ss"))
+                    dlg.PrintDocument(CType(documentoFlow, System.Windows.Documents.IDocumentPaginatorSource).DocumentPaginator, "Impressão de Carta - " & Format(Now(), "dd/MM/yyyy hh:mm:ss"))
+                End Using
+            End Using
 
             _Controlador.Progresso_Sucesso += 1
         Catch ex As Exception
