@@ -67,9 +67,9 @@ Public Class UC_Escritorio_Mensagem_Configuracao_Geral
                 End If
 
             Case Key.Escape
-                ' Unlike closing through the header, this path hides the screen without raising
-                ' Fechou_Tela and without asking about unsaved changes.
-                Ocultar_Tela(Me, 300, 0, True, Nothing, False, Nothing)
+                ' Closes the same way as the back button: asks about unsaved changes, cancels them
+                ' and closes through the header, which raises Fechou_Tela.
+                Button_Voltar_Click(Button_Voltar, New RoutedEventArgs())
 
             Case Else
                 ' Desmarca para que os outros controles recebam o evento
