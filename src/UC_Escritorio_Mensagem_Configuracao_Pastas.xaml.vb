@@ -87,24 +87,24 @@ Public Class UC_Escritorio_Mensagem_Configuracao_Pastas
         End If
 
         Dim Dialogo_Apagar As Dialogo = New Dialogo(Tela_Raiz, Tela_Em_Si, "Atenção", "Deseja realmente remover a pasta selecionada?", New String(1) {"Sim", "Não"}, New String(1) {"Estilo_Botao_Apagar", "Estilo_Botao_Busca"}, False, "", Tamanhos_Dialogo_Modal.Media, Nothing, Button_Apagar, False, "", True, False)
-        AddHandler Dialogo_Apagar.Dialogo_Concluido, Sub(Dlg As Dialogo, e As Dialogo_Concluido_EventArgs)
+        AddHandler Dialogo_Apagar.Dialogo_Concluido, Async Sub(Dlg As Dialogo, e As Dialogo_Concluido_EventArgs)
                                                          If Dlg.Botao_Selecionado = "Não" Then Exit Sub
                                                          ' The selection is read when the dialog closes, not
                                                          ' when it opened. Only the first selected folder is
                                                          ' removed, even if several are selected.
-                                                         Apagar_Pasta(ListBox_Pastas.SelectedItems.Cast(Of Funcionarios_Pastas_Mensagens).First)
-                                                         If ListBox_Pastas.Items.Count = 0 Then Dlg.Retorno_Foco = Button_Adicionar
+                                                         Await Apagar_Pasta(ListBox_Pastas.SelectedItems.Cast(Of Funcionarios_Pastas_Mensagens).First)
+                                                         If Not Controlador_Mensagem.Controlador_Pastas.Lista_Tem_Registros Then Button_Adicionar.Focus()
                                                      End Sub
     End Sub
 
-    Private Async Sub Apagar_Pasta(Pasta As Funcionarios_Pastas_Mensagens)
-        ' The delete and the list refresh run off the UI thread. The caller does not wait for
-        ' them.
+    Private Async Function Apagar_Pasta(Pasta As Funcionarios_Pastas_Mensagens) As Task
+        ' The delete and the list refresh run off the UI thread. The caller awaits the returned
+        ' task.
         Await Task.Factory.StartNew(Sub()
                                         Controlador_Mensagem.Controlador_Pastas.Deletar_Linha(Pasta, True)
                                         Controlador_Mensagem.Controlador_Pastas.Pesquisar_Pasta_Mensagem(True)
                                     End Sub)
-    End Sub
+    End Function
 
     Private Sub Button_OK_Click(sender As Object, e As RoutedEventArgs) Handles Button_OK.Click
         Dim _Mensagem As String = ""
