@@ -180,6 +180,8 @@ Public Class UC_Financeiro_Visualizar_TreeView
                 End If
             End If
 
+            If Me._Stack_Ultimas_Ordens.Count = 0 Then Exit Sub
+
             Items = Me._Stack_Ultimas_Ordens.Pop()
 
         Else
