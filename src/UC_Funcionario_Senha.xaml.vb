@@ -56,12 +56,13 @@ Public Class UC_Funcionario_Senha
     End Sub
     Private Sub Codigo_LostFocus(sender As Object, e As RoutedEventArgs) Handles Codigo.LostFocus
         Nome.Text = ""
+        _Funcionario = Nothing
 
         If IsNumeric(Codigo.Text) = False Then Exit Sub
         If Codigo.Text = "" Then Exit Sub
         If Val(Codigo.Text) < 1 Then Exit Sub
 
-        Dim Contexto = Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+        Using Contexto = Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
         Dim qFuncs = From Func In Contexto.Set(Of Funcionarios)()
                      Where Func.Codigo = Codigo.Text
                      Select Funcionarios = New Funcionarios With {.Codigo = Func.Codigo,
@@ -71,6 +72,7 @@ Public Class UC_Funcionario_Senha
                                                                   .Inativo = Func.Inativo,
                                                                   .Senha = Func.Senha}
         _Funcionario = qFuncs.FirstOrDefault
+        End Using
         If IsNothing(_Funcionario) Then Exit Sub
 
         Nome.Text = _Funcionario.Apelido
