@@ -11,10 +11,12 @@ Public Class UC_Funcionarios_Aniversariantes
         Orderby.Add(New S9_Utilitarios_Dados.OrderBy(S9_Utilitarios_Dados.OrderBy.order.desc, "Proximo_Aniversario"))
         Dim Lista = Await Controlador.Pesquisar_Funcionario(, Orderby)
 
-        ' With no employees the whole panel is collapsed. Nothing here makes it visible again, so
-        ' it stays collapsed after later reloads.
+        ' With no employees the whole panel is collapsed. It is shown again when a later reload
+        ' finds employees.
         If Lista.Count = 0 Then
             Me.Tela_Raiz.Visibility = Windows.Visibility.Collapsed
+        Else
+            Me.Tela_Raiz.Visibility = Windows.Visibility.Visible
         End If
 
         lstFuncionarios.Itens = Lista
