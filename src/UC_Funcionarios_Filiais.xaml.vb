@@ -199,7 +199,7 @@ Public Class UC_Funcionarios_Filiais
             Exit Sub
         End If
 
-        Dim Tela_Auxiliar As New Tela_Busca_Basicos(Of Filiais, Filiais)(Me._Tela_Pai.Tela_Raiz, Me._Tela_Pai.Tela_Em_Si, "Filiais - Busca", Me.B_Adicionar_Permitido, ,, Filtro_Obrigatorio,,,,,, New Thickness(215, 30, 215, 30), Me.B_Adicionar_Restrito)
+        Dim Tela_Auxiliar As New Tela_Busca_Basicos(Of Filiais, Filiais)(Me._Tela_Pai.Tela_Raiz, Me._Tela_Pai.Tela_Em_Si, "Filiais - Busca", Me.B_Adicionar_Restrito, ,, Filtro_Obrigatorio,,,,,, New Thickness(215, 30, 215, 30), Me.B_Adicionar_Restrito)
         Tela_Pai.DChecker.Forcar_Carregar()
         AddHandler Tela_Auxiliar.Selecionou_Entidade, AddressOf Buscou_Filial_Restrito
     End Sub
