@@ -116,6 +116,7 @@ Public Class UC_Funcionarios_Historico_Novo_Historico
             End Select
 
         Catch e1 As Exception
+            e.Ocorreu_Erro = True
             Mensagem_Erro = e1.Message
 
         End Try
