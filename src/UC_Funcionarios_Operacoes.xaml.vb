@@ -61,7 +61,7 @@ Public Class UC_Funcionarios_Operacoes
     ''' </summary>
     Private Sub B_Adicionar_Saida_Click(sender As Object, e As RoutedEventArgs) Handles B_Adicionar_Saida.Click
         Dim Tela_Busca As New Tela_Busca_Basicos(Of Operacoes, Operacoes)(_Tela_Pai.Tela_Raiz, _Tela_Pai.Tela_Em_Si,
-                                                                          "Operações de Saída - Busca", B_Adicionar_Entrada, , "",
+                                                                          "Operações de Saída - Busca", B_Adicionar_Saida, , "",
                                                                           Function(Operacao) Operacao.Entrada_Saida = "S" AndAlso
                                                                                              Operacao.Codigo > 0 AndAlso
                                                                                              Operacao.Ordem > 0,
@@ -224,12 +224,14 @@ Public Class UC_Funcionarios_Operacoes
                                                                 ' This cast must name the same type as Lista_Apagar,
                                                                 ' or it fails when the dialog closes.
                                                                 Dim Lista_Apagar_OPS = CType(Argumentos.Parametros_Adicionais, List(Of View_Funcionarios_Operacoes_Entrada))
+                                                                Dim Removidos As New List(Of View_Funcionarios_Operacoes_Entrada)
                                                                 For A = 0 To Lista_Apagar_OPS.Count - 1
                                                                     Resultado = _Tela_Pai.Controlador.Controlador_Op_Entradas.Remove_Operacao(
                                                                         Lista_Apagar_OPS(A).Codigo_Operacao, Lista_Apagar_OPS(A).Nome_Operacao)
                                                                     ' Here each message gets a trailing line break,
                                                                     ' unlike the add handlers.
                                                                     If Resultado <> "" Then Texto_Erro &= Resultado & vbNewLine
+                                                                    If Resultado = "" Then Removidos.Add(Lista_Apagar_OPS(A))
                                                                 Next
                                                                 ' Failures are shown, but the flow does not stop.
                                                                 ' The summary log below is still written.
@@ -253,12 +255,11 @@ Public Class UC_Funcionarios_Operacoes
                                                                     If Ambiente.Filial_Atual.Instancia.Gravar_Log_Mais_Detalhado = True Then
                                                                         'Aqui a operação foi realizada
                                                                         Dim Log_Detalhe As String
-                                                                        ' Resultado holds only the result of the last
-                                                                        ' removal in the loop. The detailed entries depend
-                                                                        ' on that last item alone.
-                                                                        If Resultado = "" Then
-                                                                            For A = 0 To Lista_Apagar_OPS.Count - 1
-                                                                                Log_Detalhe = " - Código: " & Lista_Apagar_OPS(A).Codigo_Operacao & ", Nome: " & Lista_Apagar_OPS(A).Nome_Operacao
+                                                                        ' Only the items whose removal returned an empty
+                                                                        ' string get a detailed entry.
+                                                                        If Removidos.Count > 0 Then
+                                                                            For A = 0 To Removidos.Count - 1
+                                                                                Log_Detalhe = " - Código: " & Removidos(A).Codigo_Operacao & ", Nome: " & Removidos(A).Nome_Operacao
                                                                                 _Tela_Pai.Grava_Log("Removeu Operções de Entrada." & Log_Detalhe, Tipo_Log.Removeu_Item)
                                                                             Next
                                                                         End If
@@ -302,11 +303,13 @@ Public Class UC_Funcionarios_Operacoes
                                                                 Dim Texto_Erro As String = ""
                                                                 ' This cast must name the same type as Lista_Apagar.
                                                                 Dim Lista_Apagar_OPS = CType(Argumentos.Parametros_Adicionais, List(Of View_Funcionarios_Operacoes_Saida))
+                                                                Dim Removidos As New List(Of View_Funcionarios_Operacoes_Saida)
                                                                 For A = 0 To Lista_Apagar_OPS.Count - 1
                                                                     Resultado = _Tela_Pai.Controlador.Controlador_Op_Saidas.Remove_Operacao(
                                                                         Lista_Apagar_OPS(A).Codigo_Operacao, Lista_Apagar_OPS(A).Nome_Operacao)
                                                                     ' Each message gets a trailing line break.
                                                                     If Resultado <> "" Then Texto_Erro &= Resultado & vbNewLine
+                                                                    If Resultado = "" Then Removidos.Add(Lista_Apagar_OPS(A))
                                                                 Next
                                                                 ' Failures are shown, but the summary log below is
                                                                 ' still written.
@@ -328,11 +331,11 @@ Public Class UC_Funcionarios_Operacoes
                                                                     If Ambiente.Filial_Atual.Instancia.Gravar_Log_Mais_Detalhado = True Then
                                                                         'Aqui a operação foi realizada
                                                                         Dim Log_Detalhe As String
-                                                                        ' Resultado holds only the last removal's result
-                                                                        ' here.
-                                                                        If Resultado = "" Then
-                                                                            For A = 0 To Lista_Apagar_OPS.Count - 1
-                                                                                Log_Detalhe = " - Código: " & Lista_Apagar_OPS(A).Codigo_Operacao & ", Nome: " & Lista_Apagar_OPS(A).Nome_Operacao
+                                                                        ' Only the items actually removed get a detailed
+                                                                        ' entry.
+                                                                        If Removidos.Count > 0 Then
+                                                                            For A = 0 To Removidos.Count - 1
+                                                                                Log_Detalhe = " - Código: " & Removidos(A).Codigo_Operacao & ", Nome: " & Removidos(A).Nome_Operacao
                                                                                 _Tela_Pai.Grava_Log("Removeu Operções de Saída." & Log_Detalhe, Tipo_Log.Removeu_Item)
                                                                             Next
                                                                         End If
