@@ -60,7 +60,7 @@ Public Class UC_Funcionarios_Permissoes_Nova_Versao
         For Each Item In Tela_Pai.Controlador.Controlador_Permissoes.Lista_Filtrada
             ' Entries that have a Template are never changed by this button.
             If Item.Template = "" Then
-                If Item.Corporate AndAlso Not Ambiente.Seguranca.Habilita_Corporate Then
+                If (Item.Corporate OrElse Item.Corporate_Plus) AndAlso Not Ambiente.Seguranca.Habilita_Corporate Then
                     Continue For
                 Else
                     Item.Valor_Boolean = Habilitado
