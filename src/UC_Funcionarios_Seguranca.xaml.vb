@@ -250,6 +250,8 @@ Public Class UC_Funcionarios_Seguranca
 
                 Controlador_Seguranca.Lista.Add(S)
 
+                Seta_Dirty()
+
                 ' The grid binds to Lista_Ordenada, so changing Lista does not refresh it by
                 ' itself.
                 Controlador_Seguranca.Envia_Propriedade_Alterada("Lista_Ordenada")
@@ -492,9 +494,14 @@ Public Class UC_Funcionarios_Seguranca
 
         ' The wait cursor covers the copy call, and the success dialog opens only after it
         ' returns.
-        Tela_Pai.Controlador.Copiar_Permissoes_Para_Todos()
-
-        Wc.Dispose()
+        Try
+            Tela_Pai.Controlador.Copiar_Permissoes_Para_Todos()
+        Catch ex As Exception
+            Dialogo.Exibir_Erro(ex, Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Retorno_Foco:=B_Marcar_Desmarcar_Todos)
+            Exit Sub
+        Finally
+            Wc.Dispose()
+        End Try
 
         Dialogo.Exibir(Tela_Pai.Tela_Raiz,
                        Tela_Pai.Tela_Em_Si,
@@ -507,9 +514,14 @@ Public Class UC_Funcionarios_Seguranca
     Private Async Sub Copiar_Segurancas_Para_Alguns(Ordens As IEnumerable(Of Integer))
         Dim Wc As New Classe_WaitCursor
 
-        Tela_Pai.Controlador.Copiar_Permissoes_Para_Alguns(Ordens)
-
-        Wc.Dispose()
+        Try
+            Tela_Pai.Controlador.Copiar_Permissoes_Para_Alguns(Ordens)
+        Catch ex As Exception
+            Dialogo.Exibir_Erro(ex, Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Retorno_Foco:=Me.B_Marcar_Desmarcar_Todos)
+            Exit Sub
+        Finally
+            Wc.Dispose()
+        End Try
 
         Dialogo.Exibir(Tela_Pai.Tela_Raiz,
                        Tela_Pai.Tela_Em_Si,
