@@ -204,7 +204,7 @@ Partial Class EmployeeSearchScreen
                                           "Atenção",
                                           "Selecione um item na lista.",
                                           Nothing, Nothing, False, "", S9_Funcoes.Tamanhos_Dialogo_Modal.Medio,
-                                          , B_Apagar)
+                                          , B_Editar)
                 Exit Sub
             End If
 
@@ -213,7 +213,7 @@ Partial Class EmployeeSearchScreen
                                           "Atenção",
                                           "Selecione apenas um item para editar.",
                                           Nothing, Nothing, False, "", S9_Funcoes.Tamanhos_Dialogo_Modal.Medio,
-                                          , B_Apagar)
+                                          , B_Editar)
                 Exit Sub
             End If
             Dim _Linha As S9_Classes.Etiquetas_Pendentes_Grid = DataGrid_Etiquetas.SelectedItem
@@ -302,7 +302,7 @@ Partial Class EmployeeSearchScreen
     Dim _UC_Filtro_Busca As UC_Detalhe_Prod_Serv_Lote_Filtro_Busca
 
     Private Sub Informa_Lote_Clicou_Lupa(sender As Object, e As Clicou_LupaEventArgs) Handles Informa_Lote.Clicou_Lupa
-        If Detalhe_Prod_Serv Is Nothing Then
+        If Detalhe_Prod_Serv.Linha_Detalhe.Ordem = 0 Then
             Busca_Codigo_Prod_Serv.Mensagem_Erro = "O campo 'Produto' deve ser preenchido."
             S9_Funcoes.Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_em_Si, "Atenção", "O campo 'Produto' deve ser preenchido.", , , , , , , , AddressOf FocusProdServCode)
             Exit Sub
