@@ -201,6 +201,12 @@ Public Class LayoutPrintSettingsControl
 
             Etiqueta_Anterior = If(e.RemovedItems.Count = 0, Nothing, e.RemovedItems(0))
 
+            Dim Colunas_Anterior = Tela_Pai.Controlador_Layout.Linha.Colunas
+            Dim Margem_Direita_Anterior = Tela_Pai.Controlador_Layout.Linha.Margem_Direita
+            Dim Margem_Esquerda_Anterior = Tela_Pai.Controlador_Layout.Linha.Margem_Esquerda
+            Dim Margem_Superior_Anterior = Tela_Pai.Controlador_Layout.Linha.Margem_Superior
+            Dim Margem_Inferior_Anterior = Tela_Pai.Controlador_Layout.Linha.Margem_Inferior
+
             '------------------------------------------------------------------------
             ' Se passou outra etiqueta, vai procura-la pra pegar o tamanho dela.
             ' Caso contrario, tem que soh verificar o "margin", porque como eh
@@ -246,7 +252,7 @@ Public Class LayoutPrintSettingsControl
                     Tela_Pai.Controlador_Layout.Linha.Colunas = Etiqueta_Nova.Colunas
                     ' Zeroing the margins before the check below makes Valida_Campos_Fora_Pagina
                     ' read 0 for the right and bottom margins. These writes and the Colunas change
-                    ' stay in place even when the selection is reverted.
+                    ' are undone when the selection is reverted.
                     Tela_Pai.Controlador_Layout.Linha.Margem_Direita = 0
                     Tela_Pai.Controlador_Layout.Linha.Margem_Esquerda = 0
                     Tela_Pai.Controlador_Layout.Linha.Margem_Superior = 0
@@ -267,6 +273,12 @@ Public Class LayoutPrintSettingsControl
                     Nao_Alterar = True
 
                     ComboBox_Etiqueta.SelectedItem = Etiqueta_Anterior
+
+                    Tela_Pai.Controlador_Layout.Linha.Colunas = Colunas_Anterior
+                    Tela_Pai.Controlador_Layout.Linha.Margem_Direita = Margem_Direita_Anterior
+                    Tela_Pai.Controlador_Layout.Linha.Margem_Esquerda = Margem_Esquerda_Anterior
+                    Tela_Pai.Controlador_Layout.Linha.Margem_Superior = Margem_Superior_Anterior
+                    Tela_Pai.Controlador_Layout.Linha.Margem_Inferior = Margem_Inferior_Anterior
 
                     Nao_Alterar = False
                 End If
