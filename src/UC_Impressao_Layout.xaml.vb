@@ -300,7 +300,7 @@ O tamanho pode ser alterado após adicionar o campo na grade."
 
                     TextBlock_Imagem.Text = .FileName
 
-                    Dim _fstr As New FileStream(.FileName, FileMode.Open, FileAccess.Read)
+                    Using _fstr As New FileStream(.FileName, FileMode.Open, FileAccess.Read)
 
                     ' Files longer than Int32.MaxValue bytes make Convert.ToInt32 throw here.
                     ReDim _bytearray(Convert.ToInt32(_fstr.Length) - 1)
@@ -316,6 +316,8 @@ O tamanho pode ser alterado após adicionar o campo na grade."
                     Imagem_Arrastar.Source = _imagem_convertida
 
                     Tela_Pai.Controlador_Layout.Troca_Visibilidade_Campos_Inserir(Classe_Layout_Impressao.Tipos_Campo.Imagem)
+
+                    End Using
 
                 End If
 
