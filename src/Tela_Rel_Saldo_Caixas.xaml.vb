@@ -323,6 +323,7 @@ Public Class Tela_Rel_Saldo_Caixas
                                      Objeto:=Nothing,
                                      Botao_Ok:=Nothing)
                           End Sub)
+            Exit Sub
         End If
 
         Ocultar_Tela(Tela_Espera,
