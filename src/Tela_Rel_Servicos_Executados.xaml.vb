@@ -125,7 +125,7 @@ Partial Public Class Tela_Rel_Servicos_Executados
         End With
 
         AddHandler _Pesquisa_Tecnico.Alterou_Template, Sub(send As Object, Nome_Template As String)
-                                                           _Pesquisa_Tecnico.Controlador.Pesquisar_Fotos = (Nome_Template = "Busca_Completa_CliFor")
+                                                           _Pesquisa_Tecnico.Controlador.Pesquisar_Fotos = (Nome_Template = "Busca_Completa_Funcionarios")
                                                        End Sub
 
         Dim Janela As Window = Janela_Responsavel
