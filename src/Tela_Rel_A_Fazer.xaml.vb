@@ -105,6 +105,7 @@ Public Class Tela_Rel_A_Fazer
                  Tamanhos_Dialogo_Modal.Media, Nothing, Nothing, AddressOf FocusNextControl, "", _
                  TextAlignment.Center, False, True, _
                  False)
+            Return
         End If
 
         'Exibe a tela de espera e depois abre o relatório
