@@ -82,6 +82,7 @@ Partial Public Class Tela_Rel_Comparativo_Vendas
                                                                                                                         ' report opens.
                                                                                                                         Me.Dispatcher.BeginInvoke(Sub()
 
+                                                                                                                                                      Try
                                                                                                                                                       ' Snapshot runs on the UI thread because Grid_Imagem
                                                                                                                                                       ' is a WPF element. TransformToDevice holds the
                                                                                                                                                       ' screen scale factor, so multiplying by 96 gives
@@ -108,6 +109,9 @@ Partial Public Class Tela_Rel_Comparativo_Vendas
                                                                                                                                                       Controlador.Abrir_Relatorio(Imagem_Grafico)
 
                                                                                                                                                       Call Log.Escrever(S9_Classe_Dados.Util.Log.Enum.Modulo.Relatorios, S9_Classe_Dados.Util.Log.Enum.Telas.Rel_Comparativo_Vendas, S9_Classe_Dados.Util.Log.Enum.Acao_INTERMEDIARIO.Imprimiu, "Imprimiu relatório")
+                                                                                                                                                      Catch Excec_Relatorio As Exception
+                                                                                                                                                          Call Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Erro", Excec_Relatorio.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, BtnImprimir, Nothing, "", TextAlignment.Center, False, True, False)
+                                                                                                                                                      End Try
 
                                                                                                                                                   End Sub)
 
@@ -229,6 +233,8 @@ Partial Public Class Tela_Rel_Comparativo_Vendas
         End If
 
         If e.Exception IsNot Nothing Then
+
+            Call Modulo_Animacoes.Ocultar_Tela(Tela_Espera)
 
             Call Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", e.Exception.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Nothing, Sub() Me.MoveFocus(New TraversalRequest(FocusNavigationDirection.Next)), "", TextAlignment.Center, False, True, False)
 
