@@ -83,7 +83,7 @@ Partial Public Class AsyncScreenHost
         ' of 0.
         Dim Altura_Util As Double = Linhas.ActualHeight
 
-        Dim Pixel_TL_Grafico As Double = Convert.ToDouble(Max_Valor) / Linhas.ActualHeight
+        Dim Pixel_TL_Grafico As Double = Convert.ToDouble(If(Max_Valor > 0, Max_Valor, Determina_Intervalo(Max_Valor))) / Linhas.ActualHeight
 
         Dim Intervalo_Linha As Integer = Determina_Intervalo(Max_Valor)
 
@@ -290,6 +290,7 @@ Partial Public Class AsyncScreenHost
                                                                                                    ' Capture is queued on the dispatcher, so it runs
                                                                                                    ' after the wait screen has been hidden.
                                                                                                    Ocultar_Tela(Tela_Espera, 300, 0, True, Sub() Me.Dispatcher.BeginInvoke(Sub()
+                                                                                                                                                                               Try
                                                                                                                                                                                ' Focus goes back to this button when the report
                                                                                                                                                                                ' closes.
                                                                                                                                                                                S9_Classes.Relatorio.Retorno_Foco = BtnImprimir
@@ -304,6 +305,9 @@ Partial Public Class AsyncScreenHost
                                                                                                                                                                                ' Lista_Final is passed as built by the last
                                                                                                                                                                                ' completed search, alongside the chart image.
                                                                                                                                                                                Controlador.Abrir_Relatorio(Imagem, Lista_Final)
+                                                                                                                                                                               Catch Excec_Relatorio As Exception
+                                                                                                                                                                                   Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Erro", Excec_Relatorio.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, BtnImprimir, Nothing, "", TextAlignment.Center, False, True, False)
+                                                                                                                                                                               End Try
                                                                                                                                                                            End Sub), False, Nothing)
                                                                                                End Sub, Nothing, True, Nothing)
 
