@@ -177,11 +177,7 @@ Partial Public Class NewContactControl
         ' In offline mode, saving goes on only when the parent record's Alteracoes_Off_Line is
         ' nonzero.
         If Banco_Dados.Base_OffLine AndAlso _Controlador_Cli_For.Linha.Alteracoes_Off_Line = 0 Then
-            If _Tela_Pai Is Nothing Then
-                Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", "Apenas novos cadastros de Clientes/Fornecedores serão exportados para a base online.", , , , , , , B_Novo)
-            Else
-                Dialogo.Exibir(_Tela_Pai.Tela_Raiz, Tela_Em_Si, "Atenção", "Apenas novos cadastros de Clientes/Fornecedores serão exportados para a base online.", , , , , , , B_Novo)
-            End If
+            Dialogo.Exibir(If(_Tela_Pai Is Nothing, Tela_Raiz, _Tela_Pai.Tela_Raiz), Tela_Em_Si, "Atenção", "Apenas novos cadastros de Clientes/Fornecedores serão exportados para a base online.", , , , , , , B_Novo)
             e.Ocorreu_Erro = True
             Exit Sub
         End If
