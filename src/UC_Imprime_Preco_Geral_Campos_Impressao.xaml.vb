@@ -163,10 +163,11 @@ Public Class UC_Imprime_Preco_Geral_Campos_Impressao
 
         For Cont As Integer = 0 To Selecao.Count - 1
             ' The loop stops at the first non-empty message. Tables removed before it stay
-            ' removed, and Atualiza_Listas is not called in that case.
+            ' removed, and Atualiza_Listas is still called in that case.
             Resultado = Me.Tela_Pai.Controlador.Remove_Tabela(Selecao(Cont).Ordem_Tabela_Precos)
 
             If Resultado <> "" Then
+                Me.Tela_Pai.Controlador.Atualiza_Listas()
                 Resultado_Dlg = New Dialogo(Me.Tela_Raiz, Me.Tela_em_Si, "Erro", Resultado)
                 Exit Sub
             End If
