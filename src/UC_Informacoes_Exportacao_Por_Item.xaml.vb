@@ -119,7 +119,7 @@ Partial Public Class ExportItemInfoControl
                                                 "",
                                                 Tamanhos_Dialogo_Modal.Media,
                                                 Nothing,
-                                                B_Apagar_Item,
+                                                B_Editar_item,
                                                 False,
                                                 "",
                                                 True,
