@@ -574,9 +574,9 @@ Public Class Tela_Informacoes
         'salva destino arquivo.
         destino_arq = SaveFile.FileName
 
-        Try
+        Dim document As DocumentFormat.OpenXml.Packaging.SpreadsheetDocument = Nothing
 
-            Dim document As DocumentFormat.OpenXml.Packaging.SpreadsheetDocument
+        Try
 
             'Abre sheet para exportacao.
             document = JaltaRio_Funcoes.OpenXml_Document_Helper.Criar_SpreadSheet(destino_arq)
@@ -643,6 +643,8 @@ Public Class Tela_Informacoes
 
 
         Catch ex As Exception
+
+            If document IsNot Nothing Then document.Dispose()
 
             ' Errors are shown on the parent screen's root when the parent is found, otherwise on
             ' this screen's root.

@@ -10,7 +10,12 @@ Partial Public Class UC_Contas_Receber_Lancamento_Cobranca_Info
 	Private Async Sub Editar_Historico_Cobranca_Click(Passo As View_Financeiro_Cobranca_Passos)
 		' Both loads are awaited before the history control is created with the same Cobranca
 		' object.
-		Await Tela_Pai.Controlador.Cobranca.Carrega_Historicos_Conta(Passo.Ordem_Conta)
+		Try
+			Await Tela_Pai.Controlador.Cobranca.Carrega_Historicos_Conta(Passo.Ordem_Conta)
+		Catch ex As Exception
+			Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Em_Si_Info_Cobranca, "Atenção", ex.Message)
+			Exit Sub
+		End Try
 		' The summary is built from this single step, passed as a one-element array.
 		Await Tela_Pai.Controlador.Cobranca.Gera_Resumo_Contas_Selecionadas({Passo})
 

@@ -81,7 +81,17 @@ Public Class UC_Informacoes_Historico_Cobranca
 
         ' The history is read into the shared controller before the child panel is built, because
         ' the child takes this same controller as its DataContext.
-        Await Controlador_Cobranca.Ler_Historico_Cobranca(Passo.Ordem_Conta_Pagar, Passo.Ordem_Filial_Conta_Pagar, Passo.Tipo_Conta_Pagar)
+        Try
+            Await Controlador_Cobranca.Ler_Historico_Cobranca(Passo.Ordem_Conta_Pagar, Passo.Ordem_Filial_Conta_Pagar, Passo.Tipo_Conta_Pagar)
+        Catch ex As Exception
+            Dim Controle_Informacoes = Arvore_Visual.Localiza_Visual_Parent(Of Tela_Informacoes)(Me, Nothing)
+            If Controle_Informacoes IsNot Nothing Then
+                Dialogo.Exibir(Controle_Informacoes.Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", , , B_Voltar)
+            Else
+                Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", , , B_Voltar)
+            End If
+            Exit Sub
+        End Try
 
         ' B_Voltar is passed as the focus target, so focus comes back to this panel's Back button
         ' when the child closes.
@@ -177,11 +187,12 @@ Public Class UC_Informacoes_Historico_Cobranca
 
             ' The steps come from Lista_Passos_Conta, not from the grid's current view. The
             ' workbook is saved before the document is closed.
-            Dim Spread_Documeto = OpenXml_Document_Helper.Criar_SpreadSheet(Caminho_Arquivo)
+            Using Spread_Documeto = OpenXml_Document_Helper.Criar_SpreadSheet(Caminho_Arquivo)
             Me.DataGrid_Cobranca_Historico.Prepara_Dados_Exportacao(Spread_Documeto, Controlador_Cobranca.Lista_Passos_Conta, "Passos de Cobrança")
             Spread_Documeto.WorkbookPart.Workbook.Save()
 
             Spread_Documeto.Close()
+            End Using
 
 
         Catch ex As Exception
