@@ -114,6 +114,7 @@ Partial Public Class UC_Lancamento_Vale_v2
 
         Try
             Tela_Pai.Controlador.Validar_Linha()
+            e.Ocorreu_Erro = False
             RaiseEvent Confirmou()
         Catch ex As S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco
             e.Ocorreu_Erro = True
