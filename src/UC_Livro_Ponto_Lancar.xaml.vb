@@ -116,8 +116,10 @@ Public Class UC_Livro_Ponto_Lancar
             Select Case e.SystemKey
                 Case Key.F10
                     e.Handled = True
-                    Tela_Pai.Controlador_Lancar.Valida_Data("E", "E")
-                    B_Gravar.Focus()
+                    If String.IsNullOrWhiteSpace(Tela_Pai.Controlador_Lancar.Linha.Entrada_Extra) Then
+                        Tela_Pai.Controlador_Lancar.Valida_Data("E", "E")
+                        B_Gravar.Focus()
+                    End If
             End Select
 
         Catch ex As Exception
@@ -187,9 +189,9 @@ Public Class UC_Livro_Ponto_Lancar
             End If
             Funcionario_Codigo.Focus()
         Catch oex_cob As S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco
+            Mensagem = oex_cob.Message
             Select Case oex_cob.Nome_Campo
                 Case "Funcionário"
-                    Mensagem = oex_cob.Message
                     Erro = Funcionario_Codigo
                     Funcionario_Codigo.Mensagem_Erro = oex_cob.Message
                 Case "Senha"
