@@ -110,6 +110,7 @@ Partial Public Class UC_Manutencao_Mensagens_Selecao_Funcionario
         ListBox_Funcionarios.DataContext = Lista
     End Sub
     Public Async Sub Pesquisa(Texto As String)
+        Try
         Await Task.Run(Sub()
                            Dim Lista_Temporaria As IQueryable(Of Funcionarios_Helper)
                            Dim Conexao = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
@@ -141,6 +142,7 @@ Partial Public Class UC_Manutencao_Mensagens_Selecao_Funcionario
 
                            ' The query runs here, on the worker thread, when AsEnumerable is
                            ' enumerated.
+                           Lista.Clear()
                            Lista.AddRange(Lista_Temporaria.AsEnumerable)
 
                            For Each Funcionario In Lista
@@ -161,6 +163,9 @@ Partial Public Class UC_Manutencao_Mensagens_Selecao_Funcionario
                            Next
                        End Sub)
 
+        Catch ex As Exception
+            Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Media, Nothing, Buscar)
+        Finally
         Dispatcher.Invoke(Sub()
                               ' List(Of T) raises no change notice, and setting the same reference
                               ' again would not refresh, so clearing first forces the ListBox to
@@ -171,6 +176,7 @@ Partial Public Class UC_Manutencao_Mensagens_Selecao_Funcionario
                               ' start another search.
                               Grid_Espera.Children.Remove(_Tela_Loading)
                           End Sub)
+        End Try
     End Sub
     Public Sub Pesquisar(Optional Texto_Funcionario As String = "")
         ' An attached indicator means a search is still running, so a second request is ignored.
