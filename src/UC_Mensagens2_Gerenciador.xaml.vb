@@ -8,7 +8,9 @@ Public Class UC_Mensagens2_Gerenciador
 
         Dim _Tela_Mae As MessagesPanel = Arvore_Logica.Localiza_Logical_Parent(Of MessagesPanel)(Me, Nothing)
 
-        Modulo_Animacoes.Ocultar_Tela(Me, 300, 0, True, Sub() _Tela_Mae.Button_Nova_Mensagem.Focus(), False, Nothing)
+        Modulo_Animacoes.Ocultar_Tela(Me, 300, 0, True, Sub()
+                                                            If _Tela_Mae IsNot Nothing Then _Tela_Mae.Button_Nova_Mensagem.Focus()
+                                                        End Sub, False, Nothing)
 
         ' The initial queries reload only when a MessagesPanel ancestor was found.
         If Not _Tela_Mae Is Nothing Then
