@@ -280,6 +280,8 @@ Public Class UC_Mensagens2_Gerenciador_Mensagens
 
         ' If the search failed, nothing is deleted.
         If Not e.Exception Is Nothing Then
+            Ocultar_Tela(_Tela_Espera, 300, 0, True, Nothing, False, Nothing)
+            _Tela_Espera = Nothing
             Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Atenção", e.Exception.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Media, Nothing, Nothing, Sub() Me.MoveFocus(New TraversalRequest(FocusNavigationDirection.Next)), "", TextAlignment.Center, False, True, False)
             Exit Sub
         End If
