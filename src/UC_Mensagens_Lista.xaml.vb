@@ -19,6 +19,12 @@ Public Class UC_Mensagens_Lista
     ''' </summary>
     Private WithEvents _Timer As Timer
 
+    ''' <summary>
+    ''' Incremented on every selection change, so a read callback queued for an earlier selection
+    ''' can tell that it no longer applies.
+    ''' </summary>
+    Private _Versao_Selecao As Integer
+
     Public Sub New()
         Me.InitializeComponent()
 
@@ -99,6 +105,7 @@ Public Class UC_Mensagens_Lista
         ' Every selection change cancels the countdown. Moving on within 3 s therefore leaves the
         ' previous message unread.
         _Timer.Stop()
+        _Versao_Selecao += 1
 
         If ListBox_Lista_Mensagens.SelectedItem Is Nothing Then Exit Sub
 
@@ -239,9 +246,14 @@ Public Class UC_Mensagens_Lista
         ' selected.
         _Timer.Stop()
 
+        Dim Versao As Integer = _Versao_Selecao
+
         Me.Dispatcher.BeginInvoke(Sub()
                                       Dim Pasta_Temp As Funcionarios_Pastas_Mensagens
                                       Dim Mensagem As View_Mensagens
+
+                                      ' A newer selection owns the countdown; this callback is stale.
+                                      If Versao <> _Versao_Selecao OrElse _Timer.Enabled Then Exit Sub
 
                                       ' The selection is read again on the UI thread, because it
                                       ' may have been cleared after Elapsed was queued.
