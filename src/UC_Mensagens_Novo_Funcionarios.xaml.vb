@@ -137,11 +137,13 @@ Public Class UC_Mensagens_Novo_Funcionarios
                     Dim Resultado = (From Funcionario As Funcionarios In Classe_Contexto.Set(Of Funcionarios)()
                                      Where Funcionario.Ordem = Ordem_Funcionario
                                      Select Apelido = Funcionario.Apelido, Cargo = Funcionario.Cargo).FirstOrDefault
+                    Classe_Contexto.Dispose()
+                    If Resultado Is Nothing Then Continue For
                     Dim Novo As New Mensagens_Funcionarios
                     Novo.Ordem_Funcionario = Ordem_Funcionario
                     Novo.Ordem_Mensagem = Me._Controlador_Mensagens.Linha.Ordem
-                    ' FirstOrDefault gives Nothing when no employee has this Ordem, and then this
-                    ' line throws.
+                    ' FirstOrDefault gives Nothing when no employee has this Ordem, and such a
+                    ' member is skipped above.
                     Novo.Apelido = Resultado.Apelido
                     Novo.Cargo = Resultado.Cargo
                     Novo.Foto = 0
@@ -173,11 +175,13 @@ Public Class UC_Mensagens_Novo_Funcionarios
                 Tem = Tem And Linha.Ordem_Funcionario = Ordem_Funcionario
                 If Tem Then Exit For
             Next
+            Classe_Contexto.Dispose()
             If Not Tem Then
                 Dim Classe_Contexto2 = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
                 Dim Resultado = (From Funcionario2 As Funcionarios In Classe_Contexto2.Set(Of Funcionarios)()
                                      Where Funcionario2.Ordem = Ordem_Funcionario
                                      Select Apelido = Funcionario2.Apelido, Cargo = Funcionario2.Cargo).FirstOrDefault
+                Classe_Contexto2.Dispose()
                 Dim Novo As New Mensagens_Funcionarios
                 Novo.Ordem_Funcionario = Ordem_Funcionario
                 Novo.Ordem_Mensagem = Me._Controlador_Mensagens.Linha.Ordem
