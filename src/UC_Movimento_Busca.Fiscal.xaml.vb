@@ -36,7 +36,12 @@ Partial Public Class UC_Movimento_Busca_Botoes_Adicionais_Fiscal
 
         ' The check above runs before subscribing so the button matches the current selection
         ' before any SelectionChanged fires.
-        AddHandler Tela_Pai.ListBox_Busca.SelectionChanged, AddressOf Verifica_Se_PV_Selecionada
+        RemoveHandler Tela_Pai.ListBox_Busca.SelectionChanged, AddressOf ListBox_Busca_SelectionChanged
+        AddHandler Tela_Pai.ListBox_Busca.SelectionChanged, AddressOf ListBox_Busca_SelectionChanged
+    End Sub
+
+    Private Sub ListBox_Busca_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
+        Verifica_Se_PV_Selecionada()
     End Sub
 
 
