@@ -45,8 +45,9 @@ Public Class UC_Movimento_Busca_Conteudo_Adicional(Of Tipo_Controlador As {Class
         'Pesquisando Itens da Seleção atual
         Dim Controlador As Tipo_Controlador = Me.Tela_Pai.Controlador
 
-        ' Expects at least one added item of type View_Movimento_Pesquisa; only the first one's
-        ' Ordem is searched.
+        ' Added items are expected to be of type View_Movimento_Pesquisa; only the first one's
+        ' Ordem is searched, and nothing is searched when no item was added.
+        If e.AddedItems.Count = 0 Then Exit Sub
         Controlador.Controlador_Itens.Pesquisar(DirectCast(e.AddedItems(0), View_Movimento_Pesquisa).Ordem)
     End Sub
 
