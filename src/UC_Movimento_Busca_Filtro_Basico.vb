@@ -110,6 +110,7 @@ Public MustInherit Class UC_Movimento_Busca_Filtro_Basico(Of Tipo_Controlador As
 
 
             db = S9_Classe_Dados.S9DbContext.Conectar(S9_Ambiente.Ambiente.Banco_Dados.Conexao_Shop9, S9_Ambiente.Ambiente.Banco_Dados.Caminho_ArqID)
+            Try
 
             Dim Ordem_Cor = Tela_Pai.Controlador.Controlador_Filtros.Ordem_Cor
             Dim Ordem_Tamanho = Tela_Pai.Controlador.Controlador_Filtros.Ordem_Tamanho
@@ -125,6 +126,9 @@ Public MustInherit Class UC_Movimento_Busca_Filtro_Basico(Of Tipo_Controlador As
 
                 Detalhe_Prod_Serv.Codigo = (From P In db.Set(Of S9_Classe_Dados.Prod_Serv)() Where (P.Ordem = Ordem_Prod_Serv) Select P.Codigo).FirstOrDefault
             End If
+            Finally
+                db.Dispose()
+            End Try
 
         End If
 
