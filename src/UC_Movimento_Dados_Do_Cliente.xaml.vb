@@ -149,6 +149,11 @@ Public Class ClientDataControl
         _Tipo_Documento_Original = CType(_Tela_Pai.Controlador_Movimento, JaltaRioClasse_Dados(Of S9_Classe_Dados.Movimento, S9DbContext)).Linha.NFCE_Cupom_Tipo_Documento
         _Documento_Original = CType(_Tela_Pai.Controlador_Movimento, JaltaRioClasse_Dados(Of S9_Classe_Dados.Movimento, S9DbContext)).Linha.NFCE_Cupom_Documento_Cliente
         _Endereco_Original = CType(_Tela_Pai.Controlador_Movimento, JaltaRioClasse_Dados(Of S9_Classe_Dados.Movimento, S9DbContext)).Linha.NFCE_Cupom_Endereco_Cliente
+        _Numero_Original = CType(_Tela_Pai.Controlador_Movimento, JaltaRioClasse_Dados(Of S9_Classe_Dados.Movimento, S9DbContext)).Linha.NFCE_Cupom_Numero_Cliente
+        _Bairro_Original = CType(_Tela_Pai.Controlador_Movimento, JaltaRioClasse_Dados(Of S9_Classe_Dados.Movimento, S9DbContext)).Linha.NFCE_Cupom_Bairro_Cliente
+        _Cidade_Original = CType(_Tela_Pai.Controlador_Movimento, JaltaRioClasse_Dados(Of S9_Classe_Dados.Movimento, S9DbContext)).Linha.NFCE_Cupom_Cidade_Cliente
+        _UF_Original = CType(_Tela_Pai.Controlador_Movimento, JaltaRioClasse_Dados(Of S9_Classe_Dados.Movimento, S9DbContext)).Linha.NFCE_Cupom_UF_Cliente
+        _CEP_Original = CType(_Tela_Pai.Controlador_Movimento, JaltaRioClasse_Dados(Of S9_Classe_Dados.Movimento, S9DbContext)).Linha.NFCE_Cupom_CEP_Cliente
 
         ' Tracking restarts after the new snapshot and before B_Voltar_Click. That method restores
         ' the snapshot only when _DChecker.IsDirty is true.
