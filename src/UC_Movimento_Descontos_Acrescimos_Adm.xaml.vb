@@ -221,10 +221,9 @@ Public Class UC_Movimento_Descontos_Acrescimos_Adm
         _Pesquisa_Funcionarios.MinHeight = 532
         _Pesquisa_Funcionarios.MinWidth = 908
 
-        ' Photos are searched only for the complete template; the comparison is case-sensitive
-        ' against this lower-case name.
+        ' Photos are searched only for the complete template, compared with its registered name.
         AddHandler _Pesquisa_Funcionarios.Alterou_Template, Sub(send, nome_template) _
-                                                                _Pesquisa_Funcionarios.Controlador.Pesquisar_Fotos = (nome_template = "busca_completa_funcionarios")
+                                                                _Pesquisa_Funcionarios.Controlador.Pesquisar_Fotos = (nome_template = "Busca_Completa_Funcionarios")
 
         Dim _Fator_Progresso_Fade = 100
 
