@@ -1,4 +1,5 @@
 Imports System.ComponentModel
+Imports System.Diagnostics
 Imports System.Windows
 Imports System.Windows.Media.Animation
 Imports JaltaRio_Funcoes
@@ -30,8 +31,8 @@ Public Class MovimentoDetalhesProduto
 
     Private Linha_Saida As S9_Classes.Movimento_Item
     ''' <summary>
-    ''' All four workers share this field. Only one worker runs at a time, and each completed
-    ''' handler reads it before starting the next, so the chain must stay sequential.
+    ''' Each worker takes the line through e.Argument and returns its photo through e.Result, so
+    ''' this field is not read by the chain, which still runs one worker at a time.
     ''' </summary>
     Private Foto As Object
 
@@ -86,8 +87,11 @@ Public Class MovimentoDetalhesProduto
 
         Exibir_Tela(UC_Fotos, Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
 
+        _BG_Foto2 = Nothing
+        _BG_Foto3 = Nothing
+        _BG_Foto4 = Nothing
         _BG_Foto1 = New BackgroundWorker
-        _BG_Foto1.RunWorkerAsync()
+        _BG_Foto1.RunWorkerAsync(Linha_Saida)
     End Sub
 
     Private Sub UC_Fotos_Clicou_Voltar() Handles UC_Fotos.Clicou_Voltar
@@ -97,7 +101,7 @@ Public Class MovimentoDetalhesProduto
 #Region "Linha"
 
     Private Sub _BG_Foto_DoWork(sender As Object, e As DoWorkEventArgs) Handles _BG_Foto1.DoWork
-        Foto = CType(Linha_Saida.Controlador_Prod_Serv, Classe_ProdServ).Controlador_Fotos.Foto_Source(1)
+        e.Result = CType(CType(e.Argument, S9_Classes.Movimento_Item).Controlador_Prod_Serv, Classe_ProdServ).Controlador_Fotos.Foto_Source(1)
     End Sub
 
     ''' <summary>
@@ -105,49 +109,53 @@ Public Class MovimentoDetalhesProduto
     ''' UC_Fotos can be changed here, but not in DoWork.
     ''' </summary>
     Private Sub _BG_Foto_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles _BG_Foto1.RunWorkerCompleted
-        UC_Fotos.Foto1.Source = Foto
+        If e.Error IsNot Nothing Then Trace.TraceError(e.Error.ToString())
+        UC_Fotos.Foto1.Source = If(e.Error Is Nothing, e.Result, Nothing)
         UC_Fotos.Foto1.Stretch = New Converter_Tamanho_Stretch().Convert(UC_Fotos.Foto1.Source, Nothing, 300, Nothing)
 
         UC_Fotos.Grid_Foto1.Children.Remove(_Espera_Circular1)
 
         _BG_Foto2 = New BackgroundWorker
-        _BG_Foto2.RunWorkerAsync()
+        _BG_Foto2.RunWorkerAsync(Linha_Saida)
     End Sub
 
     Private Sub _BG_Foto2_DoWork(sender As Object, e As DoWorkEventArgs) Handles _BG_Foto2.DoWork
-        Foto = CType(Linha_Saida.Controlador_Prod_Serv, Classe_ProdServ).Controlador_Fotos.Foto_Source(2)
+        e.Result = CType(CType(e.Argument, S9_Classes.Movimento_Item).Controlador_Prod_Serv, Classe_ProdServ).Controlador_Fotos.Foto_Source(2)
     End Sub
 
     Private Sub _BG_Foto2_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles _BG_Foto2.RunWorkerCompleted
-        UC_Fotos.Foto2.Source = Foto
+        If e.Error IsNot Nothing Then Trace.TraceError(e.Error.ToString())
+        UC_Fotos.Foto2.Source = If(e.Error Is Nothing, e.Result, Nothing)
         UC_Fotos.Foto2.Stretch = New Converter_Tamanho_Stretch().Convert(UC_Fotos.Foto2.Source, Nothing, 300, Nothing)
 
         UC_Fotos.Grid_Foto2.Children.Remove(_Espera_Circular2)
 
         _BG_Foto3 = New BackgroundWorker
-        _BG_Foto3.RunWorkerAsync()
+        _BG_Foto3.RunWorkerAsync(Linha_Saida)
     End Sub
 
     Private Sub _BG_Foto3_DoWork(sender As Object, e As DoWorkEventArgs) Handles _BG_Foto3.DoWork
-        Foto = CType(Linha_Saida.Controlador_Prod_Serv, Classe_ProdServ).Controlador_Fotos.Foto_Source(3)
+        e.Result = CType(CType(e.Argument, S9_Classes.Movimento_Item).Controlador_Prod_Serv, Classe_ProdServ).Controlador_Fotos.Foto_Source(3)
     End Sub
 
     Private Sub _BG_Foto3_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles _BG_Foto3.RunWorkerCompleted
-        UC_Fotos.Foto3.Source = Foto
+        If e.Error IsNot Nothing Then Trace.TraceError(e.Error.ToString())
+        UC_Fotos.Foto3.Source = If(e.Error Is Nothing, e.Result, Nothing)
         UC_Fotos.Foto3.Stretch = New Converter_Tamanho_Stretch().Convert(UC_Fotos.Foto3.Source, Nothing, 300, Nothing)
 
         UC_Fotos.Grid_Foto3.Children.Remove(_Espera_Circular3)
 
         _BG_Foto4 = New BackgroundWorker
-        _BG_Foto4.RunWorkerAsync()
+        _BG_Foto4.RunWorkerAsync(Linha_Saida)
     End Sub
 
     Private Sub _BG_Foto4_DoWork(sender As Object, e As DoWorkEventArgs) Handles _BG_Foto4.DoWork
-        Foto = CType(Linha_Saida.Controlador_Prod_Serv, Classe_ProdServ).Controlador_Fotos.Foto_Source(4)
+        e.Result = CType(CType(e.Argument, S9_Classes.Movimento_Item).Controlador_Prod_Serv, Classe_ProdServ).Controlador_Fotos.Foto_Source(4)
     End Sub
 
     Private Sub _BG_Foto4_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles _BG_Foto4.RunWorkerCompleted
-        UC_Fotos.Foto4.Source = Foto
+        If e.Error IsNot Nothing Then Trace.TraceError(e.Error.ToString())
+        UC_Fotos.Foto4.Source = If(e.Error Is Nothing, e.Result, Nothing)
         UC_Fotos.Foto4.Stretch = New Converter_Tamanho_Stretch().Convert(UC_Fotos.Foto4.Source, Nothing, 300, Nothing)
 
         UC_Fotos.Grid_Foto4.Children.Remove(_Espera_Circular4)
