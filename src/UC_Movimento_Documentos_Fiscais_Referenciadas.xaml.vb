@@ -454,8 +454,8 @@ Partial Public Class UC_Movimento_Documentos_Fiscais_Referenciadas
                     ' Focus goes back to the outbound search button even when the selection came
                     ' from the inbound search.
                     Ctrl = Button_Buscar_Saidas
-                    msg = ex.Message
                 End If
+                msg = ex.Message
             Catch ex As Exception
                 msg = ex.Message
             End Try
