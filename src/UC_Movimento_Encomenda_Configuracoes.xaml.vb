@@ -53,8 +53,9 @@ Public Class UC_Movimento_Encomenda_Configuracoes
             Dim log As String = "Alterou a configuração " '** LOG
             S9_Classe_Dados.Util.Log.Log.Escrever(S9_Classe_Dados.Util.Log.[Enum].Modulo.Movimentos, S9_Classe_Dados.Util.Log.[Enum].Telas.UC_Movimento_Encomenda_Configuracoes, S9_Classe_Dados.Util.Log.[Enum].Acao_INTERMEDIARIO.Nenhum, log)
         Catch ex As Exception
-            ' Flags the failure to the save button; the exception is not rethrown and nothing is
-            ' logged.
+            ' Flags the failure to the save button and shows the reason to the user; the
+            ' exception is not rethrown and nothing is logged.
+            S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Tamanho:=S9_Funcoes.Tamanhos_Dialogo_Modal.Medio, Retorno_Foco:=B_Gravar)
             e.Ocorreu_Erro = True
             Exit Sub
         End Try
