@@ -318,6 +318,13 @@ Partial Public Class UC_Movimento_Enviar_Email_NFe
                     ' non-empty value at this point.
                     S9_Funcoes.Dialogo.Dialogo_Simples.Modulo_Solicitar_Senha_Master(True, _Msg_Erro, _Senha_Permissao, Not String.IsNullOrEmpty(_Senha_Permissao), _Possui_Permissao, _Container_Raiz)
 
+                    If _Possui_Permissao = True Then
+                        _Retorno = Await Controlador.Controlador_NFe_Email.Enviar_SyncEmail(True, _Solicita_Senha, _Senha_Permissao)
+                    Else
+                        S9_Funcoes.Dialogo.Exibir(_Container_Raiz, Tela_Em_Si, "Atenção", _Msg_Erro,,,,,,,B_Enviar,,, TextAlignment.Center)
+                        Controlador.Controlador_NFe.Mensagem = _Msg_Erro
+                    End If
+
                 End If
 
         End Select
