@@ -125,7 +125,7 @@ Public Class UC_Movimento_Enviar_Email_Ticket_PDF
 
         Dim Espera As New Espera_Circular
 
-        Modulo_Animacoes.Ocultar_Tela(Espera, 300, 0, True, Nothing, False, Nothing)
+        Modulo_Animacoes.Exibir_Tela(Espera, Tela_Pai.Grid_Raiz, Tela_Em_Si, True, 300, 0, True, Nothing, Nothing, True, Nothing)
         ' Focus returns to this control when the dialog closes; a validation failure replaces it
         ' with the offending field, and it stays on B_Enviar for other errors.
         Dim Motivo_Erro As Control = B_Enviar
@@ -200,8 +200,12 @@ Public Class UC_Movimento_Enviar_Email_Ticket_PDF
     Private Async Sub StartSendEmail()
 
         ' A non-blank return value is taken as the error message of a failed send.
-        Dim M As String = Me.Controlador.Enviar_Email_Ticket()
-        If Not String.IsNullOrWhiteSpace(M) Then Throw New Exception(M)
+        Try
+            Dim M As String = Me.Controlador.Enviar_Email_Ticket()
+            If Not String.IsNullOrWhiteSpace(M) Then Throw New Exception(M)
+        Catch ex As Exception
+            Dialogo.Exibir(Tela_Pai.Grid_Raiz, Tela_Em_Si, "Erro", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, B_Enviar, Nothing, "", TextAlignment.Center, False, True, False)
+        End Try
 
     End Sub
 
