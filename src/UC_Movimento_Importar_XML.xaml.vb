@@ -995,7 +995,7 @@ Public Class UC_Movimento_Importar_XML
 
         'Verifica se o offset do Viewport (vertical) é == Op outro Offset da Tela == 0 então não faz nada, sendo que a segunda opção evita que movimente ao carregar a tela
         If DirectCast(Datagrid_Produtos_Encontrados.PART_Scroll, ScrollViewer).VerticalOffset = e.VerticalOffset Or
-           e.VerticalOffset = 0 Then Exit Sub
+           (e.VerticalOffset = 0 AndAlso e.VerticalChange = 0) Then Exit Sub
 
         ' Set before the offset change and cleared after it, so the ScrollChanged raised by the
         ' other grid sees the guard.
@@ -1015,7 +1015,7 @@ Public Class UC_Movimento_Importar_XML
 
         'Verifica se o offset do Viewport (vertical) é == Op outro Offset da Tela == 0 então não faz nada, sendo que a segunda opção evita que movimente ao carregar a tela
         If DirectCast(DataGrid_Produtos_XML.PART_Scroll, ScrollViewer).VerticalOffset = e.VerticalOffset Or
-           e.VerticalOffset = 0 Then Exit Sub
+           (e.VerticalOffset = 0 AndAlso e.VerticalChange = 0) Then Exit Sub
 
         _Alterando_Scroll = True
 
@@ -1102,14 +1102,14 @@ Public Class UC_Movimento_Importar_XML
 
     Public Sub Tela_Lotes(ByVal Item_Atual As Movimento_Item, ByVal Somente_Leitura As Boolean, Retorno_Foco As Object)
 
-        _Buscando_Prod_Serv = True
-
         If Item_Atual.Quantidade <= 0 Then
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", "Digite a quantidade para definir os lotes.")
             Exit Sub
         End If
 
         If Item_Atual.Linha_Banco_Dados.Tipo <> Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Lote) Then Exit Sub
+
+        _Buscando_Prod_Serv = True
 
         Item_Atual.Controlador_Movimento_Item_Lote.Lista_Utilizados.Clear()
         For Each Item As Movimento_Item In _Controlador_Movimento.Controlador_Itens.Lista_Tipo
@@ -1139,10 +1139,10 @@ Public Class UC_Movimento_Importar_XML
 
     Public Sub Tela_Series(ByVal Item_Atual As Movimento_Item, ByVal Somente_Leitura As Boolean, Retorno_Foco As Object)
 
-        _Buscando_Prod_Serv = True
         Dim _Item_Atual = Item_Atual
         If _Item_Atual Is Nothing Then Exit Sub
         If _Item_Atual.Linha_Banco_Dados.Tipo <> Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Serie) Then Exit Sub
+        _Buscando_Prod_Serv = True
 
         Item_Atual.Controlador_Movimento_Item_Serie.Lista_Utilizados.Clear()
         For Each Item As Movimento_Item In _Controlador_Movimento.Controlador_Itens.Lista_Tipo
