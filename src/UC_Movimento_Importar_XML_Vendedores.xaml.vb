@@ -87,7 +87,7 @@ Public Class UC_Movimento_Importar_XML_Vendedores
                                                                                                                "Estilo_Expander_Busca_Movimento", "Estilo_Borda_Externa_Movimento",
                                                                                                                "Nome", New Tela_Funcionarios_Busca_Filtro, , , , , , , , , , , , , New Classe_Funcionarios(False, False))
         With B.Controlador.Controlador_Filtro
-            .Vendedor = (Tipo = Tipos_Busca.Vendedor2)
+            .Vendedor = True
             .Vendedor_Tecnico = False
             .Tecnico = False
             .Todos_Vendedor_Tecnico = False
