@@ -651,9 +651,9 @@ Partial Public MustInherit Class UC_Movimento_Inicio(Of Tipo_Linha As Movimento_
             Me.Codigo_Vendedor_2 = Entidade_Selecionada.Codigo
             Me.Nome_Vendedor_2 = Entidade_Selecionada.Nome
             Me.Apelido_Vendedor_2 = Entidade_Selecionada.Apelido
-
-            Me._Buscando_Vendedor_2 = False
         End If
+
+        Me._Buscando_Vendedor_2 = False
     End Sub
 
 #End Region
@@ -727,9 +727,9 @@ Partial Public MustInherit Class UC_Movimento_Inicio(Of Tipo_Linha As Movimento_
             Me._Ordem_Comissionado = CType(Entidade_Selecionada, View_Cli_For_Movimento).Ordem
             Me.Codigo_Comissionado = CType(Entidade_Selecionada, View_Cli_For_Movimento).Codigo
             Me.Nome_Comissionado = CType(Entidade_Selecionada, View_Cli_For_Movimento).Nome
-
-            Me._Buscando_Comissionado = False
         End If
+
+        Me._Buscando_Comissionado = False
     End Sub
 
 #End Region
