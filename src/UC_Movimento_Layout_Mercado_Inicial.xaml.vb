@@ -494,9 +494,10 @@ Partial Public Class UC_Movimento_Layout_Mercado_Inicial
 
         End If
 
-        ' The vendor passed in is applied only when there is no starting customer or that customer
-        ' has no default vendor. Otherwise Seta_Cliente has already handled the customer's vendor.
-        If Ordem_Cliente_Inicial = 0 OrElse Me.Controlador_Movimento.Controlador_Cli_For.Linha.Ordem_Vendedor = 0 Then
+        ' The vendor passed in is applied when there is no starting customer, the movement is not
+        ' Saida, or that customer has no default vendor. Otherwise Seta_Cliente has already
+        ' handled the customer's vendor.
+        If Ordem_Cliente_Inicial = 0 OrElse Me.Controlador_Movimento.Tipo_Operacao <> Enumerador.Tipos_Operacao.Saida OrElse Me.Controlador_Movimento.Controlador_Cli_For.Linha.Ordem_Vendedor = 0 Then
             If Ordem_Vendedor_Inicial > 0 Then
                 Me.Seta_Vendedor(Ordem_Vendedor_Inicial)
 
@@ -677,12 +678,12 @@ Partial Public Class UC_Movimento_Layout_Mercado_Inicial
                 Me._Ordem_Cli_For = 0
 
             Else
+                Me.Atualiza_Cliente()
                 If Me.Codigo_Cli_For = "0" Then
                     Me.Codigo_Cli_For = ""
 
                 End If
 
-                Me.Atualiza_Cliente()
                 Exit Sub
 
             End If
@@ -719,7 +720,7 @@ Partial Public Class UC_Movimento_Layout_Mercado_Inicial
         ' vendor is applied only for Saida, and a zero default means none is applied.
         If Me.Controlador_Movimento.Tipo_Operacao = Enumerador.Tipos_Operacao.Saida Then
             If Me.Controlador_Movimento.Controlador_Cli_For.Linha.Ordem_Operacao_Padrao_Saida <> 0 Then
-                If Me.Controlador_Movimento.Controlador_Cli_For.Linha.Ordem_Operacao_Padrao_Saida <> Ordem Then
+                If Me.Controlador_Movimento.Controlador_Cli_For.Linha.Ordem_Operacao_Padrao_Saida <> Me.Controlador_Movimento.Controlador_Operacoes.Linha.Ordem Then
                     Me.Seta_Operacao(Me.Controlador_Movimento.Controlador_Cli_For.Linha.Ordem_Operacao_Padrao_Saida)
                     ' Assigned after Seta_Operacao so the locking properties are re-raised with
                     ' the customer's operation already loaded.
@@ -736,7 +737,7 @@ Partial Public Class UC_Movimento_Layout_Mercado_Inicial
 
         Else
             If Me.Controlador_Movimento.Controlador_Cli_For.Linha.Ordem_Operacao_Padrao_Entrada <> 0 Then
-                If Me.Controlador_Movimento.Controlador_Cli_For.Linha.Ordem_Operacao_Padrao_Entrada <> Ordem Then
+                If Me.Controlador_Movimento.Controlador_Cli_For.Linha.Ordem_Operacao_Padrao_Entrada <> Me.Controlador_Movimento.Controlador_Operacoes.Linha.Ordem Then
                     Me.Seta_Operacao(Me.Controlador_Movimento.Controlador_Cli_For.Linha.Ordem_Operacao_Padrao_Entrada)
                     Me.Operacao_Cli_For = Me.Controlador_Movimento.Controlador_Cli_For.Linha.Ordem_Operacao_Padrao_Entrada
 
