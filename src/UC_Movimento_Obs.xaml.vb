@@ -146,6 +146,8 @@ Public Class UC_Movimento_Obs
         If Not _DChecker.Confirma_Cancelar_Alteracoes(B_Gravar,
                                                       "Existem alterações não gravadas. Deseja sair assim mesmo?", False) Then Exit Sub
 
+        _Contexto.Dispose()
+
         S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(Me, 300, 0, True, Function() Retorno_Foco.Focus(), False, Nothing)
 
     End Sub
@@ -159,6 +161,8 @@ Public Class UC_Movimento_Obs
         _Tela_Pai.Controlador_Movimento.Desabilita_Verificador_Movimento_Alterado = True
         _Tela_Pai.Controlador_Movimento.Linha.Observacao = _Movimento.Observacao
         _Tela_Pai.Controlador_Movimento.Desabilita_Verificador_Movimento_Alterado = False
+
+        _Contexto.Dispose()
 
         S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(Me, 300, 0, True, Function() Retorno_Foco.Focus(), False, Nothing)
 
