@@ -114,6 +114,8 @@ Public Class UC_Movimento_Ordem_Servico_Configuracoes_Gerais_Listas
                 Dim Texto As String = "Alguns tipos selecionados não puderam ser removidos pois estão em uso por uma O.S."
                 If Me.DataGrid_Tipos_OS.SelectedItems.Count = 1 Then Texto = "O tipo selecionado não pode ser removido, pois está em uso por uma O.S."
                 Dialogo.Exibir(Me.Tela_Pai.Tela_Raiz, Me.Tela_Pai.Tela_Em_Si, "Remover", Texto, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Me.B_Remover_Tipo, Nothing, "", TextAlignment.Center, False, True, False)
+            Else
+                Dialogo.Exibir(Me.Tela_Pai.Tela_Raiz, Me.Tela_Pai.Tela_Em_Si, "Remover", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Me.B_Remover_Tipo, Nothing, "", TextAlignment.Center, False, True, False)
             End If
         Catch ex As Exception
             Dialogo.Exibir(Me.Tela_Pai.Tela_Raiz, Me.Tela_Pai.Tela_Em_Si, "Remover", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Me.B_Remover_Tipo, Nothing, "", TextAlignment.Center, False, True, False)
@@ -140,6 +142,8 @@ Public Class UC_Movimento_Ordem_Servico_Configuracoes_Gerais_Listas
                 Dim Texto As String = "Algumas situações selecionadas não puderam ser removidas pois estão em uso por uma O.S."
                 If Me.DataGrid_Situacoes_OS.SelectedItems.Count = 1 Then Texto = "A situação selecionada não pode ser removida, pois está em uso por uma O.S."
                 Dialogo.Exibir(Me.Tela_Pai.Tela_Raiz, Me.Tela_Pai.Tela_Em_Si, "Remover", Texto, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Nothing, Nothing, "", TextAlignment.Center, False, True, False)
+            Else
+                Dialogo.Exibir(Me.Tela_Pai.Tela_Raiz, Me.Tela_Pai.Tela_Em_Si, "Remover", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Nothing, Nothing, "", TextAlignment.Center, False, True, False)
             End If
         Catch ex As Exception
             Dialogo.Exibir(Me.Tela_Pai.Tela_Raiz, Me.Tela_Pai.Tela_Em_Si, "Remover", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, Nothing, Nothing, "", TextAlignment.Center, False, True, False)
