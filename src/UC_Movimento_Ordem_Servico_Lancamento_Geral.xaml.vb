@@ -127,7 +127,7 @@ Partial Public Class ServiceOrderEntryControl
 
         ' PreviewTextInput fires before the typed character reaches the box, so this length is the
         ' text as it stood before the current keystroke.
-        If Combo_Produto_Sem_Cadastro.Text.Trim.Length = 3 AndAlso DirectCast(Tela_Pai.Controlador, Classe_Saida_Tela_Ordem_Servico).Controlador_Movimento_Ordem_Servico.Ordem_Prod_Serv = 0 Then
+        If Combo_Produto_Sem_Cadastro.Text.Trim.Length = 3 AndAlso DirectCast(Tela_Pai.Controlador, Classe_Saida_Tela_Ordem_Servico).Controlador_Movimento_Ordem_Servico.Ordem_Prod_Serv.GetValueOrDefault() = 0 Then
             ' Letras remembers the last three-letter prefix that loaded the list. Typing again
             ' with the same prefix leaves the list as it is. Being a Static local in an instance
             ' method, it is kept per instance of this control.
@@ -642,7 +642,7 @@ Partial Public Class ServiceOrderEntryControl
                 CType(Nothing, Integer?)
             ' Clears the code together with the Ordem and name, so no part of a previous product
             ' stays linked.
-            DirectCast(Tela_Pai.Controlador, Classe_Saida_Tela_Ordem_Servico).Controlador_Movimento_Ordem_Servico.Codigo_Prod_Serv = 0
+            DirectCast(Tela_Pai.Controlador, Classe_Saida_Tela_Ordem_Servico).Controlador_Movimento_Ordem_Servico.Codigo_Prod_Serv = ""
             DirectCast(Tela_Pai.Controlador, Classe_Saida_Tela_Ordem_Servico).Controlador_Movimento_Ordem_Servico.Nome_Prod_Serv = String.Empty
         ElseIf Ordem Is Nothing Then
             If Not DirectCast(Tela_Pai.Controlador, Classe_Saida_Tela_Ordem_Servico).Controlador_Movimento_Ordem_Servico.Controlador_Prod_Serv.Acha1(Codigo, False) Then
