@@ -56,7 +56,7 @@ Public Class MovimentoOrdemServicoManutencaoFiltroControl
         ' Photos are searched only while the complete template is shown.
         AddHandler _Pesquisa_Vendedor1.Alterou_Template, Sub(send, Nome_Template) _Pesquisa_Vendedor1.Controlador.Pesquisar_Fotos = Nome_Template = "Busca_Completa_Funcionarios"
 
-        _Pesquisa_Vendedor1.Abrir_Selecao(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Tela_Pai.Buscar, Busca_Tecnico_Filtro.Text, New Thickness(30, 25, 30, 25), Tela_Pai.Buscar, False, True, True, True, True)
+        _Pesquisa_Vendedor1.Abrir_Selecao(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, Busca_Tecnico_Filtro, Busca_Tecnico_Filtro.Text, New Thickness(30, 25, 30, 25), Busca_Tecnico_Filtro, False, True, True, True, True)
         Busca_Tecnico_Filtro.Reseta_7_Segundos()
     End Sub
 
