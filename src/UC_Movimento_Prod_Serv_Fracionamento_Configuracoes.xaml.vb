@@ -66,7 +66,6 @@ Public Class UC_Movimento_Prod_Serv_Fracionamento_Configuracoes
         '   Configura Rotinas Dirty Check (apurador de registros modificados)
         ' -----------------------------------------------------------------
         _DChecker.Container = Tela_Em_Si
-        _DChecker.Start()
 
         ' -----------------------------------------------------------------
         '   Inicializa SubTabela Auxiliar (nos casos onde sempre existe apenas 1 registro cadastrado)
@@ -78,6 +77,8 @@ Public Class UC_Movimento_Prod_Serv_Fracionamento_Configuracoes
 
         Tela_Pai.Controlador.Controlador_Configuracoes.Detalhe_Operacao_Entrada.Valor_Salvar = Tela_Pai.Controlador.Controlador_Configuracoes.OPERACAO_ENTRADA_PADRAO
         Tela_Pai.Controlador.Controlador_Configuracoes.Detalhe_Operacao_Saida.Valor_Salvar = Tela_Pai.Controlador.Controlador_Configuracoes.OPERACAO_SAIDA_PADRAO
+
+        _DChecker.Start()
 
 
     End Sub

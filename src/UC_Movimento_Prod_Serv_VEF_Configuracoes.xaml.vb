@@ -46,8 +46,6 @@ Public Class UC_Movimento_Prod_Serv_VEF_Configuracoes
         '***********
         'Configuração do Dirty Checker
         _DChecker.Container = Grid_Host
-        'Inicia o DirtyChecker
-        _DChecker.Start()
 
 #Disable Warning
 
@@ -62,6 +60,9 @@ Public Class UC_Movimento_Prod_Serv_VEF_Configuracoes
         Tela_Pai.Controlador.Controlador_Configuracoes.Envia_Propriedade_Alterada("Detalhe_Operacao_Saida")
 
 #Enable Warning
+
+        'Inicia o DirtyChecker
+        _DChecker.Start()
 
     End Sub
 
