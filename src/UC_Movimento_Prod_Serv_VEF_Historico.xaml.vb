@@ -68,6 +68,7 @@ Public Class UC_Movimento_Prod_Serv_VEF_Historico
     ''' </summary>
     Private Async Sub Pesquisar()
 
+        Try
         Await Task.Run(Sub()
 
                            Using BM As S9DbContext = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
@@ -108,6 +109,9 @@ Public Class UC_Movimento_Prod_Serv_VEF_Historico
                            End Using
 
                        End Sub)
+        Catch ex As Exception
+            MessageBox.Show(ex.Message)
+        End Try
 
     End Sub
 
