@@ -45,10 +45,12 @@ Public Class UC_Movimento_Troca_Simplificada_Encontrar
 
     Private Sub UC_Movimento_Troca_Simplificada_Encontrar_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         ' Tela_Pai is found through the logical tree, so it can only be resolved once the control
-        ' is loaded.
+        ' is loaded. Remove-then-add keeps a repeated Loaded from subscribing twice.
         If TypeOf (Tela_Pai.Tela_Pai) Is MovementScreenBase Then
+            RemoveHandler CType(Tela_Pai.Tela_Pai, MovementScreenBase).PropertyChanged, AddressOf tl_PropertyChanged
             AddHandler CType(Tela_Pai.Tela_Pai, MovementScreenBase).PropertyChanged, AddressOf tl_PropertyChanged
         End If
+        RemoveHandler Tela_Pai.Controlador_Movimento.PropertyChanged, AddressOf Controlador_Movimento_Property_Changed
         AddHandler Tela_Pai.Controlador_Movimento.PropertyChanged, AddressOf Controlador_Movimento_Property_Changed
     End Sub
 
