@@ -195,8 +195,8 @@ Public Class UC_Movimento_Troca_Simplificada_Prod_Serv_Cabecalho
 
         Else
 
-            MyBase.Concluir_Adicionar(Adicionou_Na_Lista,
-                                      Linha_Edicao)
+            Await MyBase.Concluir_Adicionar(Adicionou_Na_Lista,
+                                            Linha_Edicao)
 
         End If
 
@@ -283,7 +283,7 @@ Public Class UC_Movimento_Troca_Simplificada_Prod_Serv_Cabecalho
                     Controlador.Controlador_Documentos_Fiscais_Referenciados.Linha.Numero_Documento = Me.Controlador_Movimento.Controlador_Documentos_Fiscais_Referenciados.Linha.Numero_Documento And
                     Controlador.Controlador_Documentos_Fiscais_Referenciados.Linha.Sequencial_ECF = Me.Controlador_Movimento.Controlador_Documentos_Fiscais_Referenciados.Linha.Sequencial_ECF And
                     Controlador.Controlador_Documentos_Fiscais_Referenciados.Linha.Tipo_Documento = Me.Controlador_Movimento.Controlador_Documentos_Fiscais_Referenciados.Linha.Tipo_Documento And
-                    Controlador.Controlador_Documentos_Fiscais_Referenciados.Linha.Data_Emissao = Me.Controlador_Movimento.Controlador_Documentos_Fiscais_Referenciados.Linha.Data_Emissao
+                    Nullable.Equals(Controlador.Controlador_Documentos_Fiscais_Referenciados.Linha.Data_Emissao, Me.Controlador_Movimento.Controlador_Documentos_Fiscais_Referenciados.Linha.Data_Emissao)
 
                 End Function).FirstOrDefault
 
