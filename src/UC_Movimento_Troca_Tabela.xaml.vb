@@ -1,6 +1,7 @@
 Imports System.ComponentModel
 Imports System.Windows
 Imports System.Windows.Controls
+Imports System.Windows.Data
 Imports System.Windows.Input
 Imports S9_Classes
 Imports S9_Funcoes
@@ -98,6 +99,8 @@ Public Class UC_Movimento_Troca_Tabela
         If Container_Desabilitar Is Nothing Then
             Container_Desabilitar = Me.Tela_Em_Si
         End If
+
+        BindingOperations.GetBindingExpression(Me.JaltaRioComboBox_Tabela_Preco, ComboBox.SelectedValueProperty)?.UpdateSource()
 
         Try
             Controlador_Movimento.Valida_Troca_Tabela(Ordem_Tabela_Preco)
