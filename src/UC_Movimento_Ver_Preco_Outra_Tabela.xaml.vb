@@ -33,15 +33,18 @@ Public Class UC_Movimento_Ver_Preco_Outra_Tabela
     ''' WithEvents is required for the Handles clause on Controlador_Itens_Pesquisa_Concluida.
     ''' </summary>
     Private WithEvents _Novo_Controlador As Classe_Movimento_Saida_Tela_Saida
+    Private ReadOnly _Trava_Novo_Controlador As New Object
     Public ReadOnly Property Novo_Controlador As Classe_Movimento_Saida_Tela_Saida
         Get
             ' Created on first access, which can happen on a worker thread inside Busca_Movimento.
             ' PropertyChanged is then raised from that thread.
-            If _Novo_Controlador Is Nothing Then
-                _Novo_Controlador = New Classe_Movimento_Saida_Tela_Saida(True)
-                RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("Novo_Controlador"))
-            End If
-            Return _Novo_Controlador
+            SyncLock _Trava_Novo_Controlador
+                If _Novo_Controlador Is Nothing Then
+                    _Novo_Controlador = New Classe_Movimento_Saida_Tela_Saida(True)
+                    RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("Novo_Controlador"))
+                End If
+                Return _Novo_Controlador
+            End SyncLock
         End Get
     End Property
     Private _Controlador_Tabela As New Classe_Tabelas_Preco
@@ -213,9 +216,14 @@ Public Class UC_Movimento_Ver_Preco_Outra_Tabela
         Set(ByVal value As Integer)
             _Quantidade_Parcelas_Nova_Tabela = value
 
+            If value = 0 Then
+                _Valor_Parcela_Nova_Tabela = 0
+            Else
+                _Valor_Parcela_Nova_Tabela = _Preco_Final_Somado_Nova_Tabela / value
+            End If
+
             RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("Quantidade_Parcelas_Nova_Tabela"))
-            ' This only announces the change. Valor_Parcela_Nova_Tabela is recomputed only in
-            ' Prepara_Nova_Tabela.
+            ' This announces the recomputed Valor_Parcela_Nova_Tabela.
             RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("Valor_Parcela_Nova_Tabela"))
 
         End Set
@@ -660,9 +668,13 @@ Fecha_Tela:
 
             Await Me.Dispatcher.InvokeAsync(Sub()
 
-                                                Mensagem = "O valor mínimo para " & Ex_Enumeradores.Ler_Nome(_Forma_Pagamento_Selecionado) & " é de " & FormatNumber(Valor_Minimo_Parcelas, 2)
+                                                If Limite_Parcelas <= 0 OrElse Quantidade_Parcelas <= Limite_Parcelas Then
 
-                                                Me.TextBox_Quantidade_Parcelas.Mensagem_Erro = Mensagem
+                                                    Mensagem = "O valor mínimo para " & Ex_Enumeradores.Ler_Nome(_Forma_Pagamento_Selecionado) & " é de " & FormatNumber(Valor_Minimo_Parcelas, 2)
+
+                                                    Me.TextBox_Quantidade_Parcelas.Mensagem_Erro = Mensagem
+
+                                                End If
 
                                             End Sub)
 
@@ -722,9 +734,13 @@ Fecha_Tela:
 
             Await Me.Dispatcher.InvokeAsync(Sub()
 
-                                                Mensagem = "O valor mínimo para " & Ex_Enumeradores.Ler_Nome(_Forma_Pagamento_Selecionado) & " é de " & FormatNumber(Valor_Minimo_Parcelas_Nova_Tabela, 2)
+                                                If Limite_Parcelas_Nova_Tabela <= 0 OrElse Quantidade_Parcelas_Nova_Tabela <= Limite_Parcelas_Nova_Tabela Then
 
-                                                Me.TextBox_Quantidade_Parcelas_Nova_Tabela.Mensagem_Erro = Mensagem
+                                                    Mensagem = "O valor mínimo para " & Ex_Enumeradores.Ler_Nome(_Forma_Pagamento_Selecionado) & " é de " & FormatNumber(Valor_Minimo_Parcelas_Nova_Tabela, 2)
+
+                                                    Me.TextBox_Quantidade_Parcelas_Nova_Tabela.Mensagem_Erro = Mensagem
+
+                                                End If
 
                                             End Sub)
 
