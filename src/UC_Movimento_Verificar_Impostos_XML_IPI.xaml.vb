@@ -28,6 +28,7 @@ Public Class UC_Movimento_Verificar_Impostos_XML_IPI
 
     Private Sub ComboBox_CST_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles ComboBox_CST_IPI.SelectionChanged
         ' Every combo item must be a Fonte_Dados_IPI, or DirectCast throws.
+        If ComboBox_CST_IPI.SelectedItem Is Nothing Then Exit Sub
         Prepara_Interface(DirectCast(ComboBox_CST_IPI.SelectedItem, Fonte_Dados_IPI).Configuracao)
     End Sub
 
