@@ -25,6 +25,9 @@ Public Class UC_Movimento_Verificar_Impostos_XML_Outros
     End Property
     Dim _Tela_Pai As S9_Telas.VerificarImpostosXml
 
+    Private ReadOnly _CFOP_Prod_Ligados As New System.Collections.Generic.HashSet(Of Movimento_Item_Entrada)
+    Private ReadOnly _CFOP_Serv_Ligados As New System.Collections.Generic.HashSet(Of Movimento_Item)
+
     Private Sub CFOP_Clicou_Lupa(sender As System.Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles CFOP.Clicou_Lupa
 
         Dim _Movimento_Item_Entrada As Movimento_Item_Entrada = DataContext
@@ -35,6 +38,7 @@ Public Class UC_Movimento_Verificar_Impostos_XML_Outros
         
         ' The selection updates the database row only when the saved value changes. The chosen key
         ' goes into both Codigo_CFOP_Prod_NF and CFOP_NF.
+        If _CFOP_Prod_Ligados.Add(_Movimento_Item_Entrada) Then
         AddHandler _Movimento_Item_Entrada.Detalhe_CFOP_Prod_NF.Valor_SalvarChanged, Sub()
                                                                                         _Movimento_Item_Entrada.Linha_Banco_Dados.Ordem_CFOP_Prod_NF = _Movimento_Item_Entrada.Detalhe_CFOP_Prod_NF.Valor_Salvar
                                                                                         _Movimento_Item_Entrada.Linha_Banco_Dados.Nome_CFOP_Prod_NF = _Movimento_Item_Entrada.Detalhe_CFOP_Prod_NF.Valor_Detalhe
@@ -42,6 +46,7 @@ Public Class UC_Movimento_Verificar_Impostos_XML_Outros
                                                                                         _Movimento_Item_Entrada.Linha_Banco_Dados.CFOP_NF = _Movimento_Item_Entrada.Detalhe_CFOP_Prod_NF.Valor_Chave
 
                                                                                     End Sub
+        End If
 
 
     End Sub
@@ -52,10 +57,11 @@ Public Class UC_Movimento_Verificar_Impostos_XML_Outros
 
         If Movimento_Item Is Nothing Then Exit Sub
 
-        Movimento_Item.Detalhe_CFOP_Serv_NF.Selecionar(Tela_Pai.Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Pai.Tela_Em_Si, "CFOP - Busca", Me.FCI, Nothing, CFOP.Text, Nothing, Nothing, Nothing, "", Nothing, Nothing, Nothing, CFOP, False, False, S9_Ambiente.Ambiente.Estilo_Borda_Fundo_Modulos.Busca, Nothing, 0, True, True, True, "")
+        Movimento_Item.Detalhe_CFOP_Serv_NF.Selecionar(Tela_Pai.Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Pai.Tela_Em_Si, "CFOP - Busca", Me.FCI, Nothing, CFOP_Serv.Text, Nothing, Nothing, Nothing, "", Nothing, Nothing, Nothing, CFOP_Serv, False, False, S9_Ambiente.Ambiente.Estilo_Borda_Fundo_Modulos.Busca, Nothing, 0, True, True, True, "")
         
         ' CFOP_NF is the same field the goods lookup writes, so whichever selection changes last
         ' sets it.
+        If _CFOP_Serv_Ligados.Add(Movimento_Item) Then
         AddHandler Movimento_Item.Detalhe_CFOP_Serv_NF.Valor_SalvarChanged, Sub()
                                                                                 Movimento_Item.Linha_Banco_Dados.Ordem_CFOP_Serv_NF = Movimento_Item.Detalhe_CFOP_Serv_NF.Valor_Salvar
                                                                                 Movimento_Item.Linha_Banco_Dados.Nome_CFOP_Serv_NF = Movimento_Item.Detalhe_CFOP_Serv_NF.Valor_Detalhe
@@ -63,6 +69,7 @@ Public Class UC_Movimento_Verificar_Impostos_XML_Outros
                                                                                 Movimento_Item.Linha_Banco_Dados.CFOP_NF = Movimento_Item.Detalhe_CFOP_Serv_NF.Valor_Chave
 
                                                                             End Sub
+        End If
 
 
     End Sub
