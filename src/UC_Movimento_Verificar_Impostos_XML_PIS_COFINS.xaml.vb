@@ -52,8 +52,8 @@ Public Class UC_Movimento_Verificar_Impostos_XML_PIS_COFINS
     End Sub
 
     ''' <summary>
-    ''' Three of these four calls set Grid_Valores_PIS_COFINS. Prepara_COFINS_Normal sets it last,
-    ''' so it follows Configuracao_Normal, and reordering the calls changes that.
+    ''' Three of these four calls set Grid_Valores_PIS_COFINS. Afterwards the outer values grid is
+    ''' shown when either the Normal or the Substituicao setting is enabled.
     ''' </summary>
     Private Sub Prepara_Interface(Opcoes As S9_Classes.Configuracoes_Tela_PIS_COFINS)
 
@@ -62,6 +62,7 @@ Public Class UC_Movimento_Verificar_Impostos_XML_PIS_COFINS
 
         Prepara_COFINS_Normal(Opcoes.Configuracao_Normal)
         Prepara_COFINS_Substituicao(Opcoes.Configuracao_Substituicao)
+        If Opcoes.Configuracao_Normal.Exibir_PIS_COFINS OrElse Opcoes.Configuracao_Substituicao.Exibir_PIS_COFINS Then JaltaRio_Funcoes.Visibilidade.SetVisibilidade_Atual(Grid_Valores_PIS_COFINS, Windows.Visibility.Visible)
 
     End Sub
 

@@ -4,14 +4,15 @@ Imports JaltaRio_Funcoes
 Public Class UC_NFe_Complementar_Detalhes_PIS_COFINS
     ''' <summary>
     ''' PIS and COFINS receive the same Normal and Substituicao settings. The call order matters:
-    ''' each of the first three calls resets Grid_Valores_PIS_COFINS. Prepara_COFINS_Normal runs
-    ''' last, so it decides whether the outer value grid shows.
+    ''' each of the first three calls resets Grid_Valores_PIS_COFINS. Afterwards the outer value
+    ''' grid is shown when either the Normal or the Substituicao setting is enabled.
     ''' </summary>
     Private Sub Prepara_Interface(Opcoes As S9_Classes.Configuracoes_Tela_PIS_COFINS)
         Prepara_PIS_Normal(Opcoes.Configuracao_Normal)
         Prepara_PIS_Substituicao(Opcoes.Configuracao_Substituicao)
         Prepara_COFINS_Normal(Opcoes.Configuracao_Normal)
         Prepara_COFINS_Substituicao(Opcoes.Configuracao_Substituicao)
+        If Opcoes.Configuracao_Normal.Exibir_PIS_COFINS OrElse Opcoes.Configuracao_Substituicao.Exibir_PIS_COFINS Then Visibilidade.SetVisibilidade_Atual(Grid_Valores_PIS_COFINS, Windows.Visibility.Visible)
     End Sub
 
     Private Sub Prepara_PIS_Normal(Configuracao_Normal As S9_Classes.Configuracao_PIS_COFINS)
