@@ -123,6 +123,7 @@ Public Class UC_Encomenda_Pedido_Compra_Configuracoes
             ' A failure in saving or in writing the log sets Ocorreu_Erro. If only the log fails,
             ' the settings were already saved.
             e.Ocorreu_Erro = True
+            S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Tamanho:=S9_Funcoes.Tamanhos_Dialogo_Modal.Medio, Retorno_Foco:=B_Gravar)
         End Try
 
     End Sub

@@ -145,6 +145,7 @@ Public Class UC_Movimento_Prod_Serv_Fracionamento_Configuracoes
         Catch ex As Exception
             ' On failure Start is skipped, so changes stay pending and Save stays enabled.
             e.Ocorreu_Erro = True
+            S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Tamanho:=S9_Funcoes.Tamanhos_Dialogo_Modal.Medio, Retorno_Foco:=Button_Gravar)
         End Try
 
     End Sub

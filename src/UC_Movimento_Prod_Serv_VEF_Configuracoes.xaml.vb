@@ -162,6 +162,7 @@ Public Class UC_Movimento_Prod_Serv_VEF_Configuracoes
             ' Flags the failure to the save button; because the exception stops the steps above,
             ' the checker keeps its baseline and no reopen warning is shown.
             e.Ocorreu_Erro = True
+            S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Tamanho:=S9_Funcoes.Tamanhos_Dialogo_Modal.Medio, Retorno_Foco:=B_Gravar)
         End Try
 
     End Sub

@@ -38,6 +38,7 @@ Public Class UC_NFe_Enviar_Varias_Configuracoes
         Catch ex As Exception
             ' Any failure is reported through Ocorreu_Erro instead of propagating.
             e.Ocorreu_Erro = True
+            S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Tamanho:=S9_Funcoes.Tamanhos_Dialogo_Modal.Medio, Retorno_Foco:=B_Gravar)
         End Try
     End Sub
 

@@ -58,6 +58,7 @@ Public Class UC_Recebimento_Avulso_Configuracao
         Catch ex As Exception
             ' The error is reported to the button instead of being rethrown.
             e.Ocorreu_Erro = True
+            S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Tamanho:=S9_Funcoes.Tamanhos_Dialogo_Modal.Medio, Retorno_Foco:=B_Gravar)
         End Try
     End Sub
 

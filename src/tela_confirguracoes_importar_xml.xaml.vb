@@ -81,6 +81,7 @@ Partial Public Class Tela_Confirguracoes_Importar_XML
             ' Failure is reported to the save button instead of being rethrown; Start is skipped,
             ' so the screen keeps its unsaved state.
             e.Ocorreu_Erro = True
+            S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Tamanho:=S9_Funcoes.Tamanhos_Dialogo_Modal.Medio, Retorno_Foco:=B_Gravar)
 
         End Try
 
