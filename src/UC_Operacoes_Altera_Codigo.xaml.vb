@@ -55,7 +55,7 @@ Partial Public Class UC_Operacoes_Altera_Codigo
         ' check below then catches. Empty text is not numeric and stays "".
         If IsNumeric(Novo_Codigo.Text) Then Novo_Codigo.Text = CDec(Novo_Codigo.Text).ToString
 
-        If Novo_Codigo.Text = "" Or Novo_Codigo.Text = "0" Then
+        If Not IsNumeric(Novo_Codigo.Text) OrElse CDec(Novo_Codigo.Text) <= 0 Then
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", "O campo '" & "Novo Código" &
                              "' só pode possuir valores maiores que 0. Favor corrigir.", Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, Novo_Codigo, Nothing, "", TextAlignment.Center, False, True, False)
         ElseIf CDbl(Novo_Codigo.Text) = Tela_Pai.Controlador.Linha.Codigo Then
