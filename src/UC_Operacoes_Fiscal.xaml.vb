@@ -30,7 +30,7 @@ Public Class UC_Operacoes_Fiscal
         If Ajuda_Serie_Nota Is Nothing OrElse Ajuda_Serie_Nota.Situacao <> JaltaRioControls.JaltaRioPopup_Situacao.Aberto Then
             Ajuda_Serie_Nota = New Ajuda_Serie_Nota_Scan_Op_Entrada
             'Centraliza Popup
-            Ajuda_Serie_Nota.Mostrar(Me, B_Ajuda_Serie_Nota_Scan, Nothing)
+            Ajuda_Serie_Nota.Mostrar(Me, B_Ajuda_Serie_Nota_Scan_Entrada, Nothing)
         End If
     End Sub
 
