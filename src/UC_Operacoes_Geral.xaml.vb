@@ -179,7 +179,8 @@ Partial Public Class UC_Operacoes_Geral
                 ' finalised for the branch, or when fiscal mode is running.
                 If Not Filial_Atual.Instancia.Permitir_Efetivar_PV Or Fiscal.Geral.Executando_Fiscal Then
                     Tela_Pai.Controlador.Linha.Movimenta_Estoque = False
-                ElseIf Fiscal.Geral.Executando_Fiscal Then
+                End If
+                If Fiscal.Geral.Executando_Fiscal Then
                     Tela_Pai.Controlador.Linha.Movimenta_Dinheiro = False
 
                 End If
