@@ -45,7 +45,7 @@ Public Class UC_Operacoes_Observacoes
         Static Ajuda_Observacoes_Op_Entrada As Ajuda_Observacoes_Op_Entrada
         If Ajuda_Observacoes_Op_Entrada Is Nothing OrElse Ajuda_Observacoes_Op_Entrada.Situacao = JaltaRioPopup_Situacao.Fechando Then
             Ajuda_Observacoes_Op_Entrada = New Ajuda_Observacoes_Op_Entrada
-            Ajuda_Observacoes_Op_Entrada.Mostrar(Me, B_Ajuda_Observacoes)
+            Ajuda_Observacoes_Op_Entrada.Mostrar(Me, B_Ajuda_Observacoes_Entrada)
         End If
     End Sub
     ''' <summary>
@@ -56,14 +56,14 @@ Public Class UC_Operacoes_Observacoes
         Static Ajuda_Observacoes_Substituicoes_Op_Entrada As Ajuda_Observacoes_Substituicoes_Op_Entrada
         If Ajuda_Observacoes_Substituicoes_Op_Entrada Is Nothing OrElse Ajuda_Observacoes_Substituicoes_Op_Entrada.Situacao = JaltaRioPopup_Situacao.Fechando Then
             Ajuda_Observacoes_Substituicoes_Op_Entrada = New Ajuda_Observacoes_Substituicoes_Op_Entrada
-            Ajuda_Observacoes_Substituicoes_Op_Entrada.Mostrar(Me, B_Ajuda_Substituicoes)
+            Ajuda_Observacoes_Substituicoes_Op_Entrada.Mostrar(Me, B_Ajuda_Substituicoes_Entrada)
         End If
     End Sub
     Private Sub B_Ajuda_Substituicoes_Saida_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles B_Ajuda_Substituicoes_Saida.MouseUp
         Static Ajuda_Observacoes_Substituicoes_Op_Saida As Ajuda_Observacoes_Substituicoes_Op_Saida
         If Ajuda_Observacoes_Substituicoes_Op_Saida Is Nothing OrElse Ajuda_Observacoes_Substituicoes_Op_Saida.Situacao = JaltaRioPopup_Situacao.Fechando Then
             Ajuda_Observacoes_Substituicoes_Op_Saida = New Ajuda_Observacoes_Substituicoes_Op_Saida
-            Ajuda_Observacoes_Substituicoes_Op_Saida.Mostrar(Me, B_Ajuda_Substituicoes)
+            Ajuda_Observacoes_Substituicoes_Op_Saida.Mostrar(Me, B_Ajuda_Substituicoes_Saida)
         End If
     End Sub
 #End Region
