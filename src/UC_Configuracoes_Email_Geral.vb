@@ -68,6 +68,16 @@ Partial Public Class UC_Configuracoes_Email_Geral
     End Sub
     Private Sub Mudar_Foto_Confirmado(iDialogo As Dialogo, e As Dialogo_Concluido_EventArgs)
         Me.B_Selecionar_Imagem.Focus()
+        If iDialogo.Botao_Selecionado = "Não" Then Return
+        Dim nomeArq As String = ""
+        Dim Nova_Imagem As String = Funcoes.Arquivos_Fotos.Le_Foto_JPG(2000, nomeArq, 1024, 768)
+        If nomeArq <> "" Then
+            Dim Dialogo_Erro = New Dialogo(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Atenção", nomeArq, Nothing, Nothing, False, "",
+                                           Tamanhos_Dialogo_Modal.Medio, Nothing, Nothing, False, "", True, False)
+            AddHandler Dialogo_Erro.Dialogo_Concluido, AddressOf Mostrar_Imagem_Confirmar
+        ElseIf Nova_Imagem <> "" Then
+            Tela_Pai.Controlador.Linha.Imagem_Banco = Nova_Imagem
+        End If
     End Sub
     Private Sub Mostrar_Imagem_Confirmar(iDialogo As Dialogo, e As Dialogo_Concluido_EventArgs)
         Me.B_Selecionar_Imagem.Focus()

@@ -73,7 +73,26 @@ Public Class UC_Parametros_Filial_Adicionais
 
             Tela_Pai.DChecker.Forcar_Carregar(True)
 
-            AddHandler DialogoFoto.Dialogo_Concluido, Sub() B_Alterar_Foto.Focus()
+            AddHandler DialogoFoto.Dialogo_Concluido, Sub(D As Dialogo, Args As Dialogo_Concluido_EventArgs)
+                                                          B_Alterar_Foto.Focus()
+
+                                                          If D.Botao_Selecionado = "Não" Then Exit Sub
+
+                                                          Dim Erro_Foto As String = ""
+                                                          Dim Nova_Imagem As String = Arquivos_Fotos.Le_Foto_JPG(2000, Erro_Foto, 1024, 768)
+
+                                                          If Not Erro_Foto = "" Then
+                                                              Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Em_Si, "Atenção", Erro_Foto, Nothing, Nothing, False, "",
+                                                                             Tamanhos_Dialogo_Modal.Media, Nothing, B_Alterar_Foto, Nothing, "", TextAlignment.Center, False, True, False)
+                                                              Exit Sub
+                                                          ElseIf Nova_Imagem = "" Then
+                                                              Exit Sub
+                                                          End If
+
+                                                          Tela_Pai.Controlador.Linha.Imagem_Fundo_Menu = Nova_Imagem
+                                                          Tela_Pai.Controlador.Mudou_Foto = (Tela_Pai.Controlador.Linha.Imagem_Fundo_Menu <> Tela_Pai.Imagem_Fundo_Original)
+                                                          Tela_Pai.DChecker.Envia_DirtyChanged(False)
+                                                      End Sub
 
         Else
             Tela_Pai.Controlador.Linha.Imagem_Fundo_Menu = Arquivos_Fotos.Le_Foto_JPG(2000, Mensagem_Erro, 1024, 768)
