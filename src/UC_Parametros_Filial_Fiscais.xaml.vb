@@ -118,6 +118,7 @@ Public Class UC_Parametros_Filial_Fiscais
 
         ' Walks from the end so the indices not yet visited stay valid if the selection shrinks as
         ' rows leave the list.
+        Dim Quantidade_Removida As Integer = Lista_IE_Subst_Trib.SelectedItems.Count
         For I As Integer = Lista_IE_Subst_Trib.SelectedItems.Count - 1 To 0 Step -1
             Tela_Pai.Controlador.Controlador_IE_Substituto.Lista.Remove(Lista_IE_Subst_Trib.SelectedItems(I))
         Next
@@ -125,7 +126,7 @@ Public Class UC_Parametros_Filial_Fiscais
         ' Removal only touches the in-memory list until it is written here.
         Tela_Pai.Controlador.Controlador_IE_Substituto.Gravar_Lista()
 
-        Tela_Pai.Grava_Log("Removeu " & Lista_IE_Subst_Trib.SelectedItems.Count & " registro(s) -  Inscrição Estadual",
+        Tela_Pai.Grava_Log("Removeu " & Quantidade_Removida & " registro(s) -  Inscrição Estadual",
                                             Funcoes_Util_Dados.Tipo_Log.Exclusao)
 
         ' With no rows left, Editar and Apagar have nothing to act on, so focus returns to
