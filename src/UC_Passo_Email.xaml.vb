@@ -180,6 +180,8 @@ Public Class UC_Passo_Email
     ''' </summary>
     Private Async Sub Confirmar()
 
+        Insere_Espera_Circular()
+
         Try
 
             'Carrega muitos dados no formulário do envio
@@ -194,17 +196,27 @@ Public Class UC_Passo_Email
 
         Catch vce As ValidacaoException
 
-            ' The spinner is hidden before the exception is passed on.
+            ' The spinner is hidden before the message is shown.
             Oculta_Espera_Circular()
 
-            Throw vce
+            Dialogo.Exibir(Tela_Raiz, _
+                           Tela_Em_Si, _
+                           "Atenção", _
+                           vce.Message, _
+                           Tamanho:=Tamanhos_Dialogo_Modal.Pequeno, _
+                           Botao_Fechar:=B_Voltar_Passo_Email)
 
         Catch ex As Exception
 
-            ' The spinner is hidden before the exception is passed on.
+            ' The spinner is hidden before the message is shown.
             Oculta_Espera_Circular()
 
-            Throw ex
+            Dialogo.Exibir(Tela_Raiz, _
+                           Tela_Em_Si, _
+                           "Atenção", _
+                           ex.Message, _
+                           Tamanho:=Tamanhos_Dialogo_Modal.Pequeno, _
+                           Botao_Fechar:=B_Voltar_Passo_Email)
 
         End Try
 
