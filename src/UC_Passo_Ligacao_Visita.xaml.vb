@@ -98,8 +98,15 @@ Public Class UC_Passo_Ligacao_Visita
 
         If _Contratos.Count > 0 Then
             Insere_Espera_Circular()
-            Dim _Retorno As List(Of S9_Sync_Classes.Estrutura_Dados_Tabela_Contas_Receber) = Await Thread_Executa_Processo(AddressOf _Controle.Pesquisar_Dados_Do_WEB_Service, _Contratos)
-            Oculta_Espera_Circular()
+            Try
+                Dim _Retorno As List(Of S9_Sync_Classes.Estrutura_Dados_Tabela_Contas_Receber) = Await Thread_Executa_Processo(AddressOf _Controle.Pesquisar_Dados_Do_WEB_Service, _Contratos)
+            Catch ex As Exception
+                S9_Mensagens.Mensagem_Aviso(ex.Message, 250, 50)
+                Voltar_Apos_Sucesso()
+                Exit Sub
+            Finally
+                Oculta_Espera_Circular()
+            End Try
         Else
             S9_Mensagens.Mensagem_Aviso("Não existem contas selecionadas para análise", 250, 50)
             Exit Sub
