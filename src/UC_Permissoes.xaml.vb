@@ -174,7 +174,7 @@ Partial Public Class UC_Permissoes(Of Tipo_Detalhe_Grupo As {Class, New, INotify
                                                     Where Funcionarios_Adicionar.Ordem_Funcionario = Funcionario_Adicionar.Ordem_Funcionario _
                                                     Select Funcionarios_Adicionar).FirstOrDefault
 
-            If Existe IsNot Nothing Then
+            If Existe Is Nothing Then
                 Igual = True
                 Lista_Funcionarios.Add(CType(Funcionario_Adicionar, Tipo_Detalhe_Funcionario))
                 e.Lista_Funcionarios.Add((From Funcionario In Controlador_Escritorio_Seguranca.Lista_Funcionarios_Adicionados
