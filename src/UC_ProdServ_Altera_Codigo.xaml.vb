@@ -27,6 +27,7 @@ Public Class ProdServCodeChange
 
     Public Sub New(Tela_Pai As Tela_ProdServ)
         Me.New()
+        Me.Tela_Pai = Tela_Pai
         Tela_Pai.Grava_Log("Abriu a tela Alterar Código - " & Tela_Pai.Titulo_Log, Funcoes_Util_Dados.Tipo_Log.Acesso)
 
     End Sub
