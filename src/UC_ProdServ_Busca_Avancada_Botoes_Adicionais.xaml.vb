@@ -125,6 +125,7 @@ Partial Public Class UC_ProdServ_Busca_Avancada_Botoes_Adicionais
 
         Catch ex As Exception
             ' If loading the product fails, the order screen is never configured or shown.
+            Encomenda.IsEnabled = True
             Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_Raiz, "erro", ex.Message, Tamanho_Modal:=Tamanhos_Dialogo_Modal.Padrao_1, Foco_Ao_Fechar:=Encomenda)
             Exit Sub
 
@@ -147,14 +148,14 @@ Partial Public Class UC_ProdServ_Busca_Avancada_Botoes_Adicionais
             Tela.Configurar(Menu_Principal, Item_SubMenu, "Encomendas", True)
 
             AddHandler Tela.Concluiu_Acoplar, Sub()
-                                                  If Tela_Pai.Acoplado Then
+                                                  If Tela_Pai.Acoplado AndAlso Tela_Pai.Item_Selecionado IsNot Nothing Then
                                                       ' Docking changes re-evaluate the button: it stays
                                                       ' disabled while the selected item's Tipo is "V".
                                                       Encomenda.IsEnabled = Not (Tela_Pai.Item_Selecionado.Linha_Banco_Dados.Tipo = "V")
                                                   End If
                                               End Sub
             AddHandler Tela.Concluiu_Desacoplar, Sub()
-                                                     If Not Tela_Pai.Acoplado Then
+                                                     If Not Tela_Pai.Acoplado AndAlso Tela_Pai.Item_Selecionado IsNot Nothing Then
                                                          Encomenda.IsEnabled = Not (Tela_Pai.Item_Selecionado.Linha_Banco_Dados.Tipo = "V")
                                                      End If
                                                  End Sub
@@ -247,8 +248,8 @@ Partial Public Class UC_ProdServ_Busca_Avancada_Botoes_Adicionais
 
                 Tela_Pai.Menu_Pai.Desacoplar(Tela_Estoque, False)
 
-                Tela_Estoque.Height = Tela_Pai.Width
-                Tela_Estoque.Width = Tela_Pai.Height
+                Tela_Estoque.Height = Tela_Pai.Height
+                Tela_Estoque.Width = Tela_Pai.Width
 
             End If
 
