@@ -66,6 +66,7 @@ Public Class ProductEditView
             End Select
             Foco.Mensagem_Erro = msg
         Catch ex As Exception
+            e.Ocorreu_Erro = True
             msg = ex.Message
         End Try
         S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", msg, Nothing, Nothing, False, "OK", S9_Funcoes.Tamanhos_Dialogo_Modal.Médio, Nothing, CType(Foco, System.Windows.UIElement), Nothing, "", System.Windows.TextAlignment.Center, False, True, False)
