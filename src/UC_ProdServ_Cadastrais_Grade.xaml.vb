@@ -137,8 +137,8 @@ Public Class ProdServAwaitScreen
                                                     Call Task.Factory.StartNew(Sub()
                                                                                    For Each Item In Lista
                                                                                        ' Rows with a nonzero Ordem leave both Lista and
-                                                                                       ' Lista_Filtrada. Rows with Ordem 0 are only taken
-                                                                                       ' out of Lista_Filtrada by the call below.
+                                                                                       ' Lista_Filtrada. Rows with Ordem 0 leave both
+                                                                                       ' lists through the call below.
                                                                                        If Item.Ordem <> 0 Then
                                                                                            Me.Dispatcher.BeginInvoke(New UiCallback(Sub()
                                                                                                                                         Me.Controlador.Lista.Remove(Item)
@@ -146,6 +146,7 @@ Public Class ProdServAwaitScreen
                                                                                                                                     End Sub))
                                                                                        End If
                                                                                        Me.Dispatcher.BeginInvoke(New UiCallback(Sub()
+                                                                                                                                    Me.Controlador.Lista.Remove(Item)
                                                                                                                                     Me.Controlador.Lista_Filtrada.Remove(Item)
                                                                                                                                 End Sub))
 
