@@ -73,7 +73,7 @@ Public Class ProductBatchRegistrationControl
         _Tela_Pai.Tela_Pai.Controlador_Produtos.Controlador_Lotes.Controlador_Filtro_Lote.Limpar_Propriedades()
     End Sub
     Private Sub M_Estoque_KeyDown(sender As Object, e As Input.KeyEventArgs) Handles M_Estoque.KeyDown,
-        M_Filial.KeyDown, M_Filial.KeyDown
+        M_Filial.KeyDown, M_Validade.KeyDown
         ' Handled is set first and undone in Case Else, so only Tab is consumed.
         e.Handled = True
         Select Case e.Key
