@@ -22,7 +22,24 @@ Public Class UC_ProdServ_Copiar_Cadastro
 
         ' The save runs off the UI thread, and the dialog is then marshalled back through the
         ' Dispatcher.
-        Await Task.Run(Sub() D.Gravar_Linha())
+        B_Copiar.IsEnabled = False
+
+        Try
+
+            Await Task.Run(Sub() D.Gravar_Linha())
+
+        Catch ex As Exception
+
+            Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Em_Si, "Atenção", "Não foi possível copiar o produto. " & ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.MAXIMO_1_1,
+                           Nothing, Novo_Codigo, Nothing, "", TextAlignment.Center, False, True, False)
+
+            Exit Sub
+
+        Finally
+
+            B_Copiar.IsEnabled = True
+
+        End Try
 
         Dispatcher.Invoke(Sub()
                               Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_Em_Si, "Atenção", "Produto copiado.", Nothing, Nothing, False, "",
