@@ -107,12 +107,17 @@ Public Class InitialStockScreen
             ' The import runs on a worker thread and receives the grid's dispatcher for its own UI
             ' updates; the error storyboard and spinner work is posted back to the UI thread.
             Task.Factory.StartNew(Sub()
-                                      Controlador.Importar_Series_Arquivo(Diretorio_Arquivo, DataGrid_Grade.Dispatcher)
+                                      Dim Erro_Importacao As Exception = Nothing
+                                      Try
+                                          Controlador.Importar_Series_Arquivo(Diretorio_Arquivo, DataGrid_Grade.Dispatcher)
+                                      Catch ex As Exception
+                                          Erro_Importacao = ex
+                                      End Try
                                       Dispatcher.BeginInvoke(Sub()
 
                                                                  Dim Tela_Lista_Erros As Storyboard = Nothing
 
-                                                                 If Controlador.Lista_Erros_Arquivo_Serie.Count > 0 Then
+                                                                 If Erro_Importacao Is Nothing AndAlso Controlador.Lista_Erros_Arquivo_Serie.Count > 0 Then
                                                                      ' The storyboard is looked up only when the file
                                                                      ' produced errors; TryFindResource returns Nothing
                                                                      ' for a missing key, so the animation is then
@@ -125,6 +130,14 @@ Public Class InitialStockScreen
                                                                  End If
 
                                                                  Modulo_Animacoes.Ocultar_Tela(Espera_Circular, 300, 0, True, Nothing, False, Nothing)
+                                                                 Tela_Em_Si_Estoque_Inicial.IsEnabled = True
+
+                                                                 If Erro_Importacao IsNot Nothing Then
+                                                                     Dialogo.Exibir(Tela_Raiz_Estoque_Inicial, Tela_Em_Si_Estoque_Inicial,
+                                                                                    "Atenção", Erro_Importacao.Message, Nothing, Nothing, False, "",
+                                                                                    Tamanhos_Dialogo_Modal.Menor, Nothing,
+                                                                                    B_Importar_Estoque_Inicial, Nothing, "", TextAlignment.Center, False, True, False)
+                                                                 End If
                                                              End Sub)
                                   End Sub)
 
