@@ -300,7 +300,7 @@ Public Class ProductPhotosControl
     Private Sub B_Ajuda_Fotos_Explicacao_MouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles B_Ajuda_Fotos_Explicacao.MouseUp
         If Me.Popup_Ajuda_Fotos Is Nothing OrElse Popup_Ajuda_Fotos.Situacao = JaltaRioPopup_Situacao.Window_fechada Then
             Popup_Ajuda_Fotos = New Ajuda_Fotos
-            Popup_Ajuda_Fotos.Mostrar(Me, B_Ajuda_Fotos, Nothing)
+            Popup_Ajuda_Fotos.Mostrar(Me, B_Ajuda_Fotos_Explicacao, Nothing)
         End If
     End Sub
 
