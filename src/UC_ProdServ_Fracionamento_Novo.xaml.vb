@@ -168,10 +168,15 @@ Public Class UC_ProdServ_Fracionamento_Novo
         End If
 
         ' The product itself cannot come back from the search because of Ordem_Produto_Ignorar, so
-        ' only the type is checked here.
+        ' only the type and the decimal places are checked here.
         If Entidade_Selecionada.Tipo <> Ex_Enumeradores.Ler_Codigo(Enumerador.Tipos_Prod_Serv.Simples) Then
             Dialogo.Exibir(Tela_Raiz, Tela_em_Si, "Atenção", "Não é possível fracionar um produto quando o produto em que será fracionado é do tipo " & Ex_Enumeradores.Ler_Nome(Ex_Enumeradores.Ler_Item(Of Enumerador.Tipos_Prod_Serv, String)(Entidade_Selecionada.Tipo, False)).ToLower & ".", Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, TextBox_Codigo_Produto, Nothing, "", TextAlignment.Center, False, True, False)
 
+            Exit Sub
+        End If
+
+        If Tela_Pai.Controlador_Produtos.Linha.Qtde_Fracionada_Casas_Decimais > Entidade_Selecionada.Qtde_Fracionada_Casas_Decimais Then
+            Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_em_Si, "Atenção", "Não é possível fracionar um produto quando o produto fracionado aceita quantidade com menos casas decimais.", Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, TextBox_Codigo_Produto, Nothing, "", TextAlignment.Center, False, True, False)
             Exit Sub
         End If
 
@@ -179,6 +184,7 @@ Public Class UC_ProdServ_Fracionamento_Novo
         Tela_Pai.Controlador_Produtos.Controlador_Fracionamento.Linha.Ordem_Prod_Serv_Fracionado = Entidade_Selecionada.Ordem
         Tela_Pai.Controlador_Produtos.Controlador_Fracionamento.Linha.Casas_Decimais = Entidade_Selecionada.Qtde_Fracionada_Casas_Decimais
         Tela_Pai.Controlador_Produtos.Controlador_Fracionamento.Linha.Codigo_Prod_Serv_Fracionado = Entidade_Selecionada.Codigo
+        Tela_Pai.Controlador_Produtos.Controlador_Fracionamento.Linha.Nome_Prod_Serv_Fracionado = Entidade_Selecionada.Nome
 
         Dim Achou As Integer = (From Fracionamento As View_Prod_Serv_Fracionamento In Tela_Pai.Controlador_Produtos.Controlador_Fracionamento.Lista
                                 Where Fracionamento.Ordem_Prod_Serv_Fracionado = Tela_Pai.Controlador_Produtos.Controlador_Fracionamento.Linha.Ordem_Prod_Serv_Fracionado
