@@ -200,8 +200,8 @@ Public Class UC_ProdServ_Localizacao_Nova_Localizacao
             Dim Top_Final As Decimal
             ' Adds both side paddings to the base. For example, padding 10 on each side gives 392
             ' + 20 = 412.
-            Left_Final = 392 + (Tela_Selecao.Padding.Right + Tela_Selecao.Padding.Left)
-            Top_Final = 508 + (Tela_Selecao.Padding.Top + Tela_Selecao.Padding.Bottom)
+            Left_Final = 392 + (Tela_Selecao.Padding.Top + Tela_Selecao.Padding.Bottom)
+            Top_Final = 508 + (Tela_Selecao.Padding.Right + Tela_Selecao.Padding.Left)
 
             ' On close, the form shrinks back to Tela_Raiz's minimums (230 high, 420 wide in the
             ' XAML).
@@ -235,8 +235,8 @@ Public Class UC_ProdServ_Localizacao_Nova_Localizacao
 
             Dim Left_Final As Decimal
             Dim Top_Final As Decimal
-            Left_Final = 392 + (Tela_Selecao.Padding.Right + Tela_Selecao.Padding.Left)
-            Top_Final = 508 + (Tela_Selecao.Padding.Top + Tela_Selecao.Padding.Bottom)
+            Left_Final = 392 + (Tela_Selecao.Padding.Top + Tela_Selecao.Padding.Bottom)
+            Top_Final = 508 + (Tela_Selecao.Padding.Right + Tela_Selecao.Padding.Left)
 
             AddHandler Tela_Selecao.Unloaded, Sub()
                                                   Animar_Altura(Me, CInt(ActualHeight), CInt(Tela_Raiz.MinHeight), , 100, 0, Sub() Me.Height = Tela_Raiz.MinHeight, True)
