@@ -200,8 +200,34 @@ Public Class ProdServEditScreen
 
         ' Pesquisar(True) runs off the UI thread, and the wait indicator is cleared afterwards on
         ' the dispatcher.
-        Await Task.Run(Sub() Tela_Pai.Controlador_Produtos.Controlador_Precos.Pesquisar(True))
-        Await Dispatcher.InvokeAsync(Sub() _Espera_Circular = Nothing)
+        Dim Mensagem_Erro As String = ""
+        Try
+            Await Task.Run(Sub() Tela_Pai.Controlador_Produtos.Controlador_Precos.Pesquisar(True))
+        Catch ex As Exception
+            Mensagem_Erro = ex.Message
+        End Try
+        Await Dispatcher.InvokeAsync(Sub()
+                                         _Espera_Circular = Nothing
+
+                                         If Not String.IsNullOrWhiteSpace(Mensagem_Erro) Then
+                                             Call S9_Funcoes.Dialogo.Exibir(Tela_Pai.Tela_Raiz,
+                                                                            Tela_Pai.Tela_Em_Si,
+                                                                            "Atenção",
+                                                                            Mensagem_Erro,
+                                                                            Nothing, Nothing,
+                                                                            False,
+                                                                            "",
+                                                                            S9_Funcoes.Tamanhos_Dialogo_Modal.Pequeno,
+                                                                            Nothing,
+                                                                            Nothing,
+                                                                            Nothing,
+                                                                            "",
+                                                                            TextAlignment.Center,
+                                                                            False,
+                                                                            True,
+                                                                            False)
+                                         End If
+                                     End Sub)
 
     End Sub
 
