@@ -239,13 +239,31 @@ Public Class PromotionalPriceControl
         Catch ex3 As Falha_Insercao
             ' Only a failure whose third inner exception names the unique constraint
             ' UN_Prod_Serv_Promocao becomes the overlapping-period message.
+            e.Ocorreu_Erro = True
             If ex3.InnerException.InnerException.InnerException.Message.Contains("UN_Prod_Serv_Promocao") Then
 
-                e.Ocorreu_Erro = True
                 Dialogo.Exibir(_Tela_Pai.Tela_Pai.Tela_Raiz,
                                _Tela_Pai.Tela_Pai.Tela_Em_Si,
                                "Atenção",
                                "Já existe uma promoção lançada para este periodo. Favor verificar.",
+                               Nothing,
+                               Nothing,
+                               False,
+                               "",
+                               Tamanhos_Dialogo_Modal.Minimo,
+                               Nothing,
+                               Foco,
+                               Nothing,
+                               "",
+                               TextAlignment.Center,
+                               False,
+                               True,
+                               False)
+            Else
+                Dialogo.Exibir(_Tela_Pai.Tela_Pai.Tela_Raiz,
+                               _Tela_Pai.Tela_Pai.Tela_Em_Si,
+                               "Atenção",
+                               ex3.Message,
                                Nothing,
                                Nothing,
                                False,
