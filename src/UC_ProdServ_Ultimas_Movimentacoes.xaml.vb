@@ -82,8 +82,7 @@ Public Class ProdServUltimasMovimentacoesScreen
         If Ex_Enumeradores.Ler_Item(Of Enumerador.Tipos_Operacao, String)(_Linha.Entrada_Saida, True) = Enumerador.Tipos_Operacao.Saida Then
             Select Case Ex_Enumeradores.Ler_Item(Of Enumerador.Operacao_Saida, String)(_Linha.Tipo_Operacao, False)
 
-                Case Enumerador.Operacao_Saida.Envio_Manutencao
-                Case Enumerador.Operacao_Saida.Venda
+                Case Enumerador.Operacao_Saida.Envio_Manutencao, Enumerador.Operacao_Saida.Venda
 
                     ' The screen is configured and detached from the menu before Editar loads the
                     ' document identified by the row's Ordem.
