@@ -22,12 +22,13 @@ Public Class UC_Prod_Serv_Observacoes
 
         Me._Tela_Pai = Tela_Busca
 
-        Dim S9 = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
+        Using S9 = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
 
-        ' FirstOrDefault gives Nothing when no product has this Ordem, so the note box is then
-        ' left without text.
-        Dim Observacao = (From ProdServ In S9.Set(Of Prod_Serv) Where ProdServ.Ordem = Prod_Serv.Linha_Banco_Dados.Ordem Select Obs = ProdServ.Observacao).FirstOrDefault()
-        Texto_Observacao.Text = Observacao
+            ' FirstOrDefault gives Nothing when no product has this Ordem, so the note box is then
+            ' left without text.
+            Dim Observacao = (From ProdServ In S9.Set(Of Prod_Serv) Where ProdServ.Ordem = Prod_Serv.Linha_Banco_Dados.Ordem Select Obs = ProdServ.Observacao).FirstOrDefault()
+            Texto_Observacao.Text = Observacao
+        End Using
 
     End Sub
 
