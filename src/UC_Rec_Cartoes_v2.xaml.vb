@@ -64,11 +64,8 @@ Partial Public Class CardBlockedScreen
         _Container_Raiz = Container_Raiz
         _Container_Desabilitar = Container_Desabilitar
 
+        ' Substituir_Controlador also attaches the blocked-card handler to the controller.
         Substituir_Controlador(Controlador)
-
-        ' Must follow Substituir_Controlador, since the handler is attached to
-        ' _Controlador_Cartoes.
-        AddHandler _Controlador_Cartoes.Cartao_Atual_Bloqueado, AddressOf Tratar_Evento_Cartao_Bloqueado
 
         ' A local DataContext overrides the inherited one, so later Substituir_Controlador calls
         ' leave this button bound to the controller given here.
@@ -99,7 +96,13 @@ Partial Public Class CardBlockedScreen
     ''' Resetting DataContext rebinds every inherited binding in the XAML to the new controller.
     ''' </summary>
     Public Sub Substituir_Controlador(Novo As Classe_Formas_Recebimento_Pagamento_Parcela_Cartao_v2)
+        If _Controlador_Cartoes IsNot Nothing Then
+            RemoveHandler _Controlador_Cartoes.Cartao_Atual_Bloqueado, AddressOf Tratar_Evento_Cartao_Bloqueado
+        End If
         _Controlador_Cartoes = Novo
+        If _Controlador_Cartoes IsNot Nothing Then
+            AddHandler _Controlador_Cartoes.Cartao_Atual_Bloqueado, AddressOf Tratar_Evento_Cartao_Bloqueado
+        End If
         DataContext = Controlador_Cartoes
     End Sub
 
