@@ -166,6 +166,9 @@ Public Class InstallmentScreen
                             'Mostra a mensagem de erro
                             controle = Me.Conta_Busca
 
+                        Case Else
+                            Exit Sub
+
                     End Select
 
                     'Mostra a mensagem de erro
@@ -300,7 +303,7 @@ Public Class InstallmentScreen
         If Me._competenciaManutHelpPopup Is Nothing OrElse
             Me._competenciaManutHelpPopup.Situacao = JaltaRioPopup_Situacao.Fechada Then
             Me._competenciaManutHelpPopup = New Ajuda_Competencia_Pagar_Manutencao
-            Me._competenciaManutHelpPopup.Mostrar(Me, Me.B_Ajuda_Data_Competencia)
+            Me._competenciaManutHelpPopup.Mostrar(Me, Me.B_Ajuda_Data_Competencia_Manut_Pagar)
         End If
     End Sub
 
