@@ -74,10 +74,10 @@ Public Class UC_Rel_Cli_For_Normal_Geral
         ' Only these four customer types allow the last-purchase filter. For any other type the
         ' print-date box is cleared first, so a disabled grid cannot keep a tick that still
         ' affects the report.
-        If CType(e.AddedItems(0), Enum_Combo).Valor = Enumerador.Relatorios.Tipo_Relatorio_Tipo_Cliente_Fornecedor.Clientes_Normal _
+        If e.AddedItems.Count > 0 AndAlso (CType(e.AddedItems(0), Enum_Combo).Valor = Enumerador.Relatorios.Tipo_Relatorio_Tipo_Cliente_Fornecedor.Clientes_Normal _
         Or CType(e.AddedItems(0), Enum_Combo).Valor = Enumerador.Relatorios.Tipo_Relatorio_Tipo_Cliente_Fornecedor.Clientes_Prospect _
         Or CType(e.AddedItems(0), Enum_Combo).Valor = Enumerador.Relatorios.Tipo_Relatorio_Tipo_Cliente_Fornecedor.Clientes_Fornecedores _
-        Or CType(e.AddedItems(0), Enum_Combo).Valor = Enumerador.Relatorios.Tipo_Relatorio_Tipo_Cliente_Fornecedor.Clientes_Funcionarios Then
+        Or CType(e.AddedItems(0), Enum_Combo).Valor = Enumerador.Relatorios.Tipo_Relatorio_Tipo_Cliente_Fornecedor.Clientes_Funcionarios) Then
 
             Me.Grid_Ultima_Compra.IsEnabled = True
 
