@@ -160,8 +160,9 @@ Partial Public Class UC_Rel_Comissoes_Geral
 
     Private Sub _Pesquisa_Cli_For_Terminou_Pesquisa(ByVal Cancelado As Boolean,
                                                ByVal Entidade_Selecionada As Cli_For) Handles _Pesquisa_Cli_For.Terminou_Pesquisa
-        ' Only a cancelled search keeps the previous agent.
+        ' A cancelled search or one without a selection keeps the previous agent.
         If Cancelado Then Exit Sub
+        If Entidade_Selecionada Is Nothing Then Exit Sub
         Tela_Pai.Controlador.Detalhe_Comissionado.Valor_Salvar = Entidade_Selecionada.Ordem
     End Sub
 
