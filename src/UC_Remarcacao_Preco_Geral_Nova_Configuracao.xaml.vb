@@ -163,9 +163,7 @@ Partial Public Class UC_Remarcacao_Preco_Geral_Nova_Configuracao
 
             Case Key.Escape
 
-                If (_DChecker.Confirma_Cancelar_Alteracoes(B_Adicionar_Remarca_Preco_Nova_Configuracao, "Existem alterações não gravadas. Deseja sair assim mesmo?", False)) Then
-                    B_Voltar_Remarca_Preco_Nova_Configuracao_Click()
-                End If
+                B_Voltar_Remarca_Preco_Nova_Configuracao_Click()
 
             Case Else
                 e.Handled = False
@@ -217,8 +215,8 @@ Partial Public Class UC_Remarcacao_Preco_Geral_Nova_Configuracao
 
             Dim num As Decimal = .Valor_Calculado_Exemplo
 
-            ' Casas_Decimais_Inteiras ends as 1 when the value is above 10 and 0 otherwise, so
-            ' Virgula below is the value Mod 10 or Mod 1. For example, 8.005 gives 8.005 Mod 1 =
+            ' Casas_Decimais_Inteiras ends as 1 when the value is above 10 and 0 otherwise.
+            ' Virgula below is the value Mod 1. For example, 8.005 gives 8.005 Mod 1 =
             ' 0.005.
             While num > 10
 
@@ -227,7 +225,7 @@ Partial Public Class UC_Remarcacao_Preco_Geral_Nova_Configuracao
 
             End While
 
-            Dim Virgula As Decimal = CDec(.Valor_Calculado_Exemplo Mod 10 ^ Casas_Decimais_Inteiras)
+            Dim Virgula As Decimal = CDec(.Valor_Calculado_Exemplo Mod 1)
             Dim Numero_Formatado As String
 
             Numero_Formatado = Format(Virgula, "###,##0.000")
