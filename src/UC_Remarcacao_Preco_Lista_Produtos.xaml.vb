@@ -99,7 +99,7 @@ Public Class UC_Remarcacao_Preco_Lista_Produtos
 
         ' When the export failed, moving to the next rule is left to
         ' _Dialogo_Erro_Dialogo_Concluido, which clears this flag.
-        If Not _Ocorreu_Erro Then
+        If Not _Ocorreu_Erro AndAlso Dialogo.Botao_Selecionado <> "Sim" Then
             Remarcar_Precos(True)
         End If
 
@@ -199,6 +199,8 @@ Public Class UC_Remarcacao_Preco_Lista_Produtos
             Lista_Produtos.Remarcar = _Atual
 
         Next
+
+        _Atual = Not _Atual
     End Sub
 
     Private Sub Gravar_Lista()
