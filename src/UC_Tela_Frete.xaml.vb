@@ -220,11 +220,9 @@ Public Class UC_Tela_Frete
         S9_Funcoes.Modulo_Animacoes.Exibir_Tela(_Espera_Circular, Me.Tela_Raiz, Me.Tela_em_Si, True)
 
         Try
-            ' Messages are cleared only when Nome carries no warning. A warning left by an earlier
-            ' duplicate-name error survives and is shown again after a successful save.
-            If String.IsNullOrWhiteSpace(_UC_Geral.Nome.Mensagem_Atencao) Then
-                Limpa_Mensagens_Erro(Me)
-            End If
+            ' Error messages are cleared before each save attempt. The Nome warning is kept and
+            ' shown after a successful save.
+            Limpa_Mensagens_Erro(Me)
             ' Detailed logging applies only to records already saved (Ordem > 0). Old values are
             ' captured before Gravar_Linha, while the Entity Framework change tracker still holds
             ' the original values.
