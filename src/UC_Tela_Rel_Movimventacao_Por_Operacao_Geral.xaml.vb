@@ -55,14 +55,14 @@ Public Class UC_Tela_Rel_Movimventacao_Por_Operacao_Geral
         ' A cancelled search leaves the current product detail unchanged.
         If Cancelado Then Exit Sub
 
-        ' Searches are switched off both before and after the three values are written; keep both
+        ' Searches are switched off before the three values are written and back on after; keep both
         ' settings if these lines are reordered.
         Tela_Pai.Controlador.Detalhe_Prod_Serv.Desabilita_Buscas = True
         ' The result must really be a Prod_Serv, or CType throws InvalidCastException.
         Tela_Pai.Controlador.Detalhe_Prod_Serv.Valor_Chave = CType(Entidade_Selecionada, Prod_Serv).Codigo
         Tela_Pai.Controlador.Detalhe_Prod_Serv.Valor_Detalhe = CType(Entidade_Selecionada, Prod_Serv).Nome
         Tela_Pai.Controlador.Detalhe_Prod_Serv.Valor_Salvar = CType(Entidade_Selecionada, Prod_Serv).Ordem
-        Tela_Pai.Controlador.Detalhe_Prod_Serv.Desabilita_Buscas = True
+        Tela_Pai.Controlador.Detalhe_Prod_Serv.Desabilita_Buscas = False
 
     End Sub
 End Class
