@@ -32,6 +32,7 @@ Public Class UC_Tela_Transportadora_Geral
 #Region "Controles Locais"
 
     Private WithEvents _UC_CEP As UC_CEP
+    Private _Pais_Com_Handler As Object
 
 #End Region
 
@@ -101,7 +102,10 @@ Public Class UC_Tela_Transportadora_Geral
     End Sub
 
     Private Sub Pais_Busca_Clicou_Lupa(sender As Object, e As RoutedEventArgs) Handles Pais_Busca.Clicou_Lupa
-        AddHandler Controlador.Pais.Selecionar_Selecionou_Entidade, Sub() Pais_Busca.Focus()
+        If _Pais_Com_Handler IsNot Controlador.Pais Then
+            AddHandler Controlador.Pais.Selecionar_Selecionou_Entidade, Sub() Pais_Busca.Focus()
+            _Pais_Com_Handler = Controlador.Pais
+        End If
         Controlador.Pais.Selecionar(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_em_Si, "Países - Busca", Inativo_Check, , Pais_Busca.Text, , , , "", , , New Thickness(200, 70, 200, 70), Pais_Busca)
     End Sub
 
