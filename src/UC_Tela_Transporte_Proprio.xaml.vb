@@ -158,6 +158,7 @@ Partial Class UC_Tela_Transporte_Proprio
             ' The parent's transport list is reloaded for its current freight so it reflects this
             ' screen's saves.
             _Tela_Pai.Controlador.Controlador_Transportes.Pesquisar(Me._Tela_Pai.Controlador.Linha.Ordem)
+            _Tela_Pai.DChecker.Pausado = False
         End If
     End Sub
 
