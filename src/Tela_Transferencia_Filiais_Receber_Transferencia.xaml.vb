@@ -397,6 +397,9 @@ Partial Public Class ReceberTransferenciaFiliaisTela
                        Duracao:=CInt(DURACAO_RETORNO_ANIMACAO),
                        CallBack:=Sub()
                                    Elemento.Height = Tela_Raiz_Receber_Transferencia.MinHeight
+                                   If TypeOf Janela Is JaltaRioJanela_Host Then
+                                     Janela.Height = Tela_Raiz_Receber_Transferencia.MinHeight
+                                   End If
                                  End Sub, _redimensionar:=True)
 
 
@@ -406,6 +409,9 @@ Partial Public Class ReceberTransferenciaFiliaisTela
                         Duracao:=CInt(DURACAO_RETORNO_ANIMACAO),
                         CallBack:=Sub()
                                     Elemento.Width = Tela_Raiz_Receber_Transferencia.MinWidth
+                                    If TypeOf Janela Is JaltaRioJanela_Host Then
+                                      Janela.Width = Tela_Raiz_Receber_Transferencia.MinWidth
+                                    End If
                                   End Sub, _redimensionar:=True)
 
     ' Cancelling, or selecting nothing, clears the supplier.

@@ -150,10 +150,16 @@ Partial Public Class UC_Transferencia_Filiais_Dados
 
         Modulo_Animacoes.Animar_Altura(Me, Me.ActualHeight, Tela_Pai.Tela_Raiz.MinHeight, Nothing, Animacao_Tempo, 0, Sub()
                                                                                                          Me.Height = Tela_Pai.Tela_Raiz.MinHeight
+                                                                                                         If TypeOf Window_Pai Is JaltaRioJanela_Host Then
+                                                                                                             Window_Pai.Height = Tela_Pai.Tela_Raiz.MinHeight
+                                                                                                         End If
                                                                                                      End Sub, True)
 
         Modulo_Animacoes.Animar_Largura(Me, Me.ActualWidth, Tela_Pai.Tela_Raiz.MinWidth, Nothing, Animacao_Tempo, 0, Sub()
                                                                                                        Me.Width = Tela_Pai.Tela_Raiz.MinWidth
+                                                                                                       If TypeOf Window_Pai Is JaltaRioJanela_Host Then
+                                                                                                           Window_Pai.Width = Tela_Pai.Tela_Raiz.MinWidth
+                                                                                                       End If
                                                                                                    End Sub, True)
         ' A cancel and a confirm with no row are handled alike: the client fields become 0, 0 and
         ' empty.
