@@ -95,12 +95,12 @@ Partial Public Class UC_Transferencia_Filiais_Receber_Transferencia_Configuracoe
             End Select
 
         Catch ex As Exception
-            ' Any other failure flags the save as failed but leaves Msg_Erro empty, so no dialog
-            ' is shown.
+            ' Any other failure flags the save as failed and its message is shown in the dialog.
+            Msg_Erro = ex.Message
             e.Ocorreu_Erro = True
         End Try
 
-        ' The message dialog appears only for required-field errors.
+        ' The message dialog appears whenever saving failed with a message.
         If Msg_Erro <> String.Empty Then
             S9_Funcoes.Dialogo.Exibir(_Tela_Pai.Tela_Raiz_Receber_Transferencia, Tela_Em_Si_Contagem_Configuracoes, "Atenção", Msg_Erro, , , , , S9_Funcoes.Tamanhos_Dialogo_Modal.Medio, , Campo_Foco)
         End If
