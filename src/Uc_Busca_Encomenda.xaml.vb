@@ -211,6 +211,11 @@ Public Class UC_Busca_Encomendas
         Tela_Pai.Controlador_Encomendas.Detalhe_Fornecedor_Busca.Valor_Chave = 0
         Tela_Pai.Controlador_Encomendas.Data_Encomenda_Busca = Nothing
         Tela_Pai.Controlador_Encomendas.Sequencia_Encomenda_Busca = 0
+        Tela_Pai.Controlador_Encomendas.Codigo_Produto_Busca = Nothing
+        Tela_Pai.Controlador_Encomendas.Ordem_Produto_Busca = Nothing
+        Tela_Pai.Controlador_Encomendas.Nome_Produto_Busca = Nothing
+        Tela_Pai.Controlador_Encomendas.Ordem_Cor_Busca = Nothing
+        Tela_Pai.Controlador_Encomendas.Ordem_Tamanho_Busca = Nothing
         ' The status resets to the first combo entry, not to no selection.
         Combo_Situacao_Encomenda.SelectedIndex = 0
         TextBox_Filial_Codigo.Focus()
