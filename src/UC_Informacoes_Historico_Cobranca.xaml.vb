@@ -155,7 +155,7 @@ Public Class UC_Informacoes_Historico_Cobranca
 
         Catch ex As Exception
             Dim Controle = Arvore_Visual.Localiza_Visual_Parent(Of Tela_Informacoes)(Me, Nothing)
-            Dialogo.Exibir(Controle.Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", , , B_Exportar_Excel)
+            Dialogo.Exibir(Controle.Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Nothing, Nothing, False, "", , , B_Imprimir)
         End Try
 
     End Sub

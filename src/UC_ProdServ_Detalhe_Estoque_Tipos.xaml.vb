@@ -494,9 +494,9 @@ Public Class UC_ProdServ_Detalhe_Estoque_Tipos
 
         Catch ex As Exception
 
-            ' Print errors are shown in the same dialog as export errors, with B_Exportar passed
-            ' again.
-            Dialogo.Exibir(_Tela_Pai.Tela_Raiz, Me.Tela_Em_Si_Detalhe_Tipo, "Atenção", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, B_Exportar, Nothing, "", TextAlignment.Center, False, True, False)
+            ' Print errors are shown in the same dialog as export errors, with focus back on
+            ' B_Imprimir.
+            Dialogo.Exibir(_Tela_Pai.Tela_Raiz, Me.Tela_Em_Si_Detalhe_Tipo, "Atenção", ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Pequeno, Nothing, B_Imprimir, Nothing, "", TextAlignment.Center, False, True, False)
 
         End Try
 

@@ -153,7 +153,7 @@ Public Class UC_Movimento_Saida_Buscar_FCI : Implements INotifyPropertyChanged
             Me.DataGrid_Contas.Imprimir("FCI", "", GrapeCity.ActiveReports.Document.Section.PageOrientation.Portrait, "", Nothing, Nothing)
         Catch ex As Exception
             Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção",
-                              ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Alerta, Nothing, Me.B_Exportar, Nothing, "", TextAlignment.Center, False, True, False)
+                              ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Alerta, Nothing, Me.B_Imprimir, Nothing, "", TextAlignment.Center, False, True, False)
         End Try
 
     End Sub
