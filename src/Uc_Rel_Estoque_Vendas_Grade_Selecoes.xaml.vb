@@ -76,9 +76,8 @@ Public Class UC_Rel_Estoque_Vendas_Grade_Selecoes
             Me.Text_Pesquisa1.Visibility = Visibility.Collapsed
             Me.Descricao_Pesquisa1.Visibility = Visibility.Collapsed
             Me.Detalhe_Pesquisa1.Visibility = Visibility.Collapsed
-            ' Collapsing the whole group also hides search fields 2 and 3, whatever their own
-            ' settings say.
-            Me.Grupo_Pesquisas.Visibility = Visibility.Collapsed
+            ' The whole group is collapsed only when search fields 2 and 3 are not used either.
+            If Not Ambiente.Configuracao_Produto.USAR_PESQUISA2 AndAlso Not Ambiente.Configuracao_Produto.USAR_PESQUISA3 Then Me.Grupo_Pesquisas.Visibility = Visibility.Collapsed
         End If
 
         If Not Ambiente.Configuracao_Produto.USAR_PESQUISA2 Then
