@@ -319,8 +319,8 @@ Partial Public Class UC_Alteracao_Preco_Filtros
     End Sub
 
     ''' <summary>
-    ''' The whole search block depends on the USAR_PESQUISA flags alone. Each row below also shows
-    ''' when its configured name is non-blank, but a row is only seen while this block is visible.
+    ''' The whole search block depends on the USAR_PESQUISA flags alone, and each row below on its
+    ''' own flag.
     ''' </summary>
     Private Sub UC_Alteracao_Preco_Filtros_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         Grid_Pesquisas.Visibility = If(Ambiente.Configuracao_Produto.USAR_PESQUISA1 Or
@@ -329,11 +329,9 @@ Partial Public Class UC_Alteracao_Preco_Filtros
                                      Visibility.Visible,
                                      Visibility.Collapsed)
 
-        ' Or evaluates both sides, so PESQUISA_1, PESQUISA_2 and PESQUISA_3 must not be Nothing
-        ' even when the matching flag is on.
-        Stack_Pesquisa1.Visibility = If(Ambiente.Configuracao_Produto.USAR_PESQUISA1 Or Ambiente.Configuracao_Produto.PESQUISA_1.Trim.Length > 0, Visibility.Visible, Visibility.Collapsed)
-        Stack_Pesquisa2.Visibility = If(Ambiente.Configuracao_Produto.USAR_PESQUISA2 Or Ambiente.Configuracao_Produto.PESQUISA_2.Trim.Length > 0, Visibility.Visible, Visibility.Collapsed)
-        Stack_Pesquisa3.Visibility = If(Ambiente.Configuracao_Produto.USAR_PESQUISA3 Or Ambiente.Configuracao_Produto.PESQUISA_3.Trim.Length > 0, Visibility.Visible, Visibility.Collapsed)
+        Stack_Pesquisa1.Visibility = If(Ambiente.Configuracao_Produto.USAR_PESQUISA1, Visibility.Visible, Visibility.Collapsed)
+        Stack_Pesquisa2.Visibility = If(Ambiente.Configuracao_Produto.USAR_PESQUISA2, Visibility.Visible, Visibility.Collapsed)
+        Stack_Pesquisa3.Visibility = If(Ambiente.Configuracao_Produto.USAR_PESQUISA3, Visibility.Visible, Visibility.Collapsed)
     End Sub
 
     Private Sub _Pesquisa_Fornecedor_Terminou_Pesquisa(Cancelado As Boolean, Entidade_Selecionada As S9_Classe_Dados.Cli_For) Handles _Pesquisa_Fornecedor.Terminou_Pesquisa

@@ -57,15 +57,13 @@ Partial Public Class UC_Remarcacao_Preco_Filtros
 
     Private Sub UC_Remarcacao_Preco_Filtros_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
 
-        ' The block shows if any USAR_PESQUISA flag is on. A row whose label has text but whose
-        ' flag is off still stays hidden while this grid is Collapsed.
+        ' The block shows if any USAR_PESQUISA flag is on. A row whose flag is off stays hidden.
         Grid_Pesquisas.Visibility = If(Ambiente.Configuracao_Produto.USAR_PESQUISA1 Or Ambiente.Configuracao_Produto.USAR_PESQUISA2 Or Ambiente.Configuracao_Produto.USAR_PESQUISA3, Visibility.Visible, Visibility.Collapsed)
 
-        ' Or evaluates both sides, so PESQUISA_1 is trimmed even when the flag is True. It must
-        ' not be Nothing when the control loads.
-        Stack_Pesquisa1.Visibility = If(Ambiente.Configuracao_Produto.USAR_PESQUISA1 Or Ambiente.Configuracao_Produto.PESQUISA_1.Trim.Length > 0, Visibility.Visible, Visibility.Collapsed)
-        Stack_Pesquisa2.Visibility = If(Ambiente.Configuracao_Produto.USAR_PESQUISA2 Or Ambiente.Configuracao_Produto.PESQUISA_2.Trim.Length > 0, Visibility.Visible, Visibility.Collapsed)
-        Stack_Pesquisa3.Visibility = If(Ambiente.Configuracao_Produto.USAR_PESQUISA3 Or Ambiente.Configuracao_Produto.PESQUISA_3.Trim.Length > 0, Visibility.Visible, Visibility.Collapsed)
+        ' Each row shows only when its USAR_PESQUISA flag is on.
+        Stack_Pesquisa1.Visibility = If(Ambiente.Configuracao_Produto.USAR_PESQUISA1, Visibility.Visible, Visibility.Collapsed)
+        Stack_Pesquisa2.Visibility = If(Ambiente.Configuracao_Produto.USAR_PESQUISA2, Visibility.Visible, Visibility.Collapsed)
+        Stack_Pesquisa3.Visibility = If(Ambiente.Configuracao_Produto.USAR_PESQUISA3, Visibility.Visible, Visibility.Collapsed)
 
     End Sub
 
