@@ -66,7 +66,6 @@ Public Class UC_Movimento_Prod_Serv_Fracionamento_Configuracoes
         '   Configura Rotinas Dirty Check (apurador de registros modificados)
         ' -----------------------------------------------------------------
         _DChecker.Container = Tela_Em_Si
-        _DChecker.Start()
 
         ' -----------------------------------------------------------------
         '   Inicializa SubTabela Auxiliar (nos casos onde sempre existe apenas 1 registro cadastrado)
@@ -78,6 +77,8 @@ Public Class UC_Movimento_Prod_Serv_Fracionamento_Configuracoes
 
         Tela_Pai.Controlador.Controlador_Configuracoes.Detalhe_Operacao_Entrada.Valor_Salvar = Tela_Pai.Controlador.Controlador_Configuracoes.OPERACAO_ENTRADA_PADRAO
         Tela_Pai.Controlador.Controlador_Configuracoes.Detalhe_Operacao_Saida.Valor_Salvar = Tela_Pai.Controlador.Controlador_Configuracoes.OPERACAO_SAIDA_PADRAO
+
+        _DChecker.Start()
 
 
     End Sub
@@ -144,6 +145,7 @@ Public Class UC_Movimento_Prod_Serv_Fracionamento_Configuracoes
         Catch ex As Exception
             ' On failure Start is skipped, so changes stay pending and Save stays enabled.
             e.Ocorreu_Erro = True
+            S9_Funcoes.Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção", ex.Message, Tamanho:=S9_Funcoes.Tamanhos_Dialogo_Modal.Medio, Retorno_Foco:=Button_Gravar)
         End Try
 
     End Sub
