@@ -188,10 +188,10 @@ Public Class UC_Informacoes_Historico_Cobranca
             ' The steps come from Lista_Passos_Conta, not from the grid's current view. The
             ' workbook is saved before the document is closed.
             Using Spread_Documeto = OpenXml_Document_Helper.Criar_SpreadSheet(Caminho_Arquivo)
-            Me.DataGrid_Cobranca_Historico.Prepara_Dados_Exportacao(Spread_Documeto, Controlador_Cobranca.Lista_Passos_Conta, "Passos de Cobrança")
-            Spread_Documeto.WorkbookPart.Workbook.Save()
+                Me.DataGrid_Cobranca_Historico.Prepara_Dados_Exportacao(Spread_Documeto, Controlador_Cobranca.Lista_Passos_Conta, "Passos de Cobrança")
+                Spread_Documeto.WorkbookPart.Workbook.Save()
 
-            Spread_Documeto.Close()
+                Spread_Documeto.Close()
             End Using
 
 

@@ -30,11 +30,6 @@ Public Class MovimentoDetalhesProduto
     Private _Espera_Circular1, _Espera_Circular2, _Espera_Circular3, _Espera_Circular4 As Espera_Circular
 
     Private Linha_Saida As S9_Classes.Movimento_Item
-    ''' <summary>
-    ''' Each worker takes the line through e.Argument and returns its photo through e.Result, so
-    ''' this field is not read by the chain, which still runs one worker at a time.
-    ''' </summary>
-    Private Foto As Object
 
     ''' <summary>
     ''' Walks up the visual tree. The photo button needs this panel to sit inside a

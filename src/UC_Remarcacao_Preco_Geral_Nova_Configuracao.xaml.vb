@@ -176,7 +176,6 @@ Partial Public Class UC_Remarcacao_Preco_Geral_Nova_Configuracao
 
         Dim Multiplicador As Integer = 0
 
-        Dim Casas_Decimais_Inteiras As Integer
         Dim Casas_Decimais As String = "0.00"
         Dim Arredonda_Decimal As Integer = 0
 
@@ -213,18 +212,7 @@ Partial Public Class UC_Remarcacao_Preco_Geral_Nova_Configuracao
 
             End If
 
-            Dim num As Decimal = .Valor_Calculado_Exemplo
-
-            ' Casas_Decimais_Inteiras ends as 1 when the value is above 10 and 0 otherwise.
-            ' Virgula below is the value Mod 1. For example, 8.005 gives 8.005 Mod 1 =
-            ' 0.005.
-            While num > 10
-
-                num = num / 10
-                Casas_Decimais_Inteiras = 1
-
-            End While
-
+            ' Virgula is the value Mod 1. For example, 8.005 gives 8.005 Mod 1 = 0.005.
             Dim Virgula As Decimal = CDec(.Valor_Calculado_Exemplo Mod 1)
             Dim Numero_Formatado As String
 
