@@ -3,7 +3,7 @@ Imports S9_Classe_Dados
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' The price change by filters (J010): the filters chosen (Detalhe_*, Controlador_Filtro) list the products with their
+''' The price change by filters: the filters chosen (Detalhe_*, Controlador_Filtro) list the products with their
 ''' prices in one or two price tables (Inicializa_Controlador_Lista_Produtos); the prices typed there are written into
 ''' those tables by Efetivar_Precos, which raises Efetivar_Precos_Detalhe with how many prices each table got.
 ''' </summary>

@@ -3,7 +3,7 @@ Imports S9_Classe_Dados
 Imports JaltaRio_Funcoes
 
 ''' <summary>
-''' The choices of the price change (J010): the price table whose prices are changed (Ordem_Tabela_Preco1, required)
+''' The choices of the price change: the price table whose prices are changed (Ordem_Tabela_Preco1, required)
 ''' and a second one shown beside it (Ordem_Tabela_Preco2, 0 = none), and which products are listed: those of the
 ''' filters (keys; 0 = no filter: product, class, subclass, group, family, maker, the three searches, the supplier
 ''' registered with the product, the entry invoice number), without the inactive ones (Nao_Mostrar_Inativos), only

@@ -4,7 +4,7 @@ Imports S9_Utilitarios_Dados
 Imports S9_Excecao.Excecoes.Validacao
 
 ''' <summary>
-''' The complete selling-price calculation (J015): Pesquisa_Produtos lists the active products of the filters (those of
+''' The complete selling-price calculation: Pesquisa_Produtos lists the active products of the filters (those of
 ''' the simplified calculation, and the products of the entry invoice chosen) with their costs and the price the rule
 ''' of each gives for the destination table; Ajustar_Precos writes the prices of the rows marked (and, when asked, the
 ''' new costs) and raises Ajustou_Custos with how many were adjusted or the error met.

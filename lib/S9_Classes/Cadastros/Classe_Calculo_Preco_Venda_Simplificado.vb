@@ -3,7 +3,7 @@ Imports S9_Classe_Dados
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' The simplified selling-price calculation (J015): for the active products of the filters (product, class, subclass,
+''' The simplified selling-price calculation: for the active products of the filters (product, class, subclass,
 ''' group, family, supplier, the three searches, maker) that have a price in the original list, the selling price is
 ''' that price plus the product's profit share (Prod_Serv.Perc_Lucro), rounded as chosen, written into the destination
 ''' list. Terminou_Calculo tells how many prices were written.

@@ -4,7 +4,7 @@ Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' The bulk change of product data (J007): the products of the chosen class, subclass, group,
+''' The bulk change of product data: the products of the chosen class, subclass, group,
 ''' family, manufacturer and NCM (none: any) get one new value, chosen in Alteracao: their tax
 ''' classes of sale and purchase, their NCM or their markup (%). Selecionar_Produtos counts those
 ''' not yet at the new value (Selecionou_Produtos); Alterar_Produtos writes it to them.

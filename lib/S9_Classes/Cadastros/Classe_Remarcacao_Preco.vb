@@ -7,7 +7,7 @@ Imports S9_Utilitarios_Dados
 Imports JaltaRio_Funcoes
 
 ''' <summary>
-''' The price re-markings (J012, table Remarcacao_Precos): a named set of product filters (Detalhe_*: product, class,
+''' The price re-markings (table Remarcacao_Precos): a named set of product filters (Detalhe_*: product, class,
 ''' subclass, group, family, the three searches, maker, supplier, currency, branch) and of rules
 ''' (Controlador_Regras) that write new prices of the products filtered into a destination price list. The products
 ''' are reviewed one by one (Controlador_Lista_Produtos, when Confirmar_Remarcacao) or re-marked at once

@@ -7,7 +7,7 @@ Imports S9_Classe_Dados
 Imports S9_Excecao.Excecoes.Validacao
 
 ''' <summary>
-''' Recovers the prices a price re-marking replaced (J013): reads the XML file the re-marking wrote before changing the
+''' Recovers the prices a price re-marking replaced: reads the XML file the re-marking wrote before changing the
 ''' prices (Classe_Remarcacao_Preco_Lista_Produtos.Gravar_XML: root Remarcacao_Precos with Data, Ordem_Tabela_Preco and
 ''' Tabela_Descricao, one Produto per product with Ordem, Codigo, Nome and Preco), checks it against the database
 ''' (Validar_XML: the errors go to Lista_Erros_Importacao, the products to Lista_Produtos with their current price) and

@@ -4,7 +4,7 @@ Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' The to-do list (J246, table A_Fazer): each employee sees the items he wrote and those whose permissions list him
+''' The to-do list (table A_Fazer): each employee sees the items he wrote and those whose permissions list him
 ''' (View_A_Fazer_Funcionarios); the search finds them by title in the area of the filter, open ones first by priority
 ''' and deadline.
 ''' </summary>

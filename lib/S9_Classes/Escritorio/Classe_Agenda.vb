@@ -6,7 +6,7 @@ Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' The contacts agenda (J244, table Agenda): each employee sees the entries he wrote and those whose permissions
+''' The contacts agenda (table Agenda): each employee sees the entries he wrote and those whose permissions
 ''' list him (View_Agenda_Funcionarios); the search finds them by name. Controlador_Contatos holds the people to talk
 ''' to of the entry, Lista_Grupos the groups the entries are filed in.
 ''' </summary>

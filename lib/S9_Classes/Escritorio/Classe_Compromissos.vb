@@ -4,7 +4,7 @@ Imports S9_Classe_Dados
 Imports S9_Excecao.Excecoes.Validacao
 
 ''' <summary>
-''' The appointments calendar (J245, table View_Compromissos). Each employee's calendar is his own; the employees its
+''' The appointments calendar (table View_Compromissos). Each employee's calendar is his own; the employees its
 ''' permissions list (View_Compromissos_Funcionarios of Ordem_Pai = the calendar's owner) may see it, and change it
 ''' when their row's Opcional ("Pode alterar") is marked. The list (Lista) holds the appointments of the day
 ''' Data_Selecionada of the employee Ordem_Funcionario_Selecionado.

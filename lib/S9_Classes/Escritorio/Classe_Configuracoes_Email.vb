@@ -6,7 +6,7 @@ Imports S9_Classe_Dados
 Imports S9_Excecao.Excecoes.Validacao
 
 ''' <summary>
-''' The e-mail servers (J265, table Configuracoes_Email): named SMTP settings (server, port, SSL, login, an optional
+''' The e-mail servers (table Configuracoes_Email): named SMTP settings (server, port, SSL, login, an optional
 ''' firewall) with the sender's name, reply address, picture and sending options. The register opens in the simple
 ''' search or alone over a sending screen; its test sends an e-mail to the reply address with the settings.
 ''' </summary>

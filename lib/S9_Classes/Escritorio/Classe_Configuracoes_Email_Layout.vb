@@ -4,7 +4,7 @@ Imports S9_Classe_Dados
 Imports S9_Excecao.Excecoes.Validacao
 
 ''' <summary>
-''' The e-mail layouts (J266, table Configuracoes_Email_Layout): for each kind of e-mail the system sends
+''' The e-mail layouts (table Configuracoes_Email_Layout): for each kind of e-mail the system sends
 ''' (Enumerador.Tipo_Tela_Email, kept in Codigo_Configuracao as its code) named layouts with subject, header and footer
 ''' texts; one of a kind may be its default. The system fields a layout shows are kept marked in Controle_Email
 ''' (their names, separated by ";"): Campos_Marcados holds them while the layout is edited.

@@ -4,7 +4,7 @@ Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' The documents register (J251, table View_Documentos): files attached to customers / suppliers or movements, each
+''' The documents register (table View_Documentos): files attached to customers / suppliers or movements, each
 ''' seen by the employee who stored it and by those its permissions list (View_Documento_Funcionarios). The search
 ''' lists them by title with the filter's area, kinds and what they are attached to.
 ''' </summary>

@@ -4,7 +4,7 @@ Imports S9_Classe_Dados
 Imports S9_Excecao.Excecoes.Validacao
 
 ''' <summary>
-''' The documents maintenance (J252): finds the stored documents (View_Documentos) in bulk, newest first, and deletes
+''' The documents maintenance: finds the stored documents (View_Documentos) in bulk, newest first, and deletes
 ''' them (with their permissions, as the documents register does) or changes their dates. The search's rows are the
 ''' documents marked for the automatic removal.
 ''' </summary>

@@ -3,7 +3,7 @@ Imports S9_Classe_Dados
 Imports S9_Excecao.Excecoes.Validacao
 
 ''' <summary>
-''' The e-mails the system sent (J253, table View_Emails_Enviados): searched by sender and configuration, newest
+''' The e-mails the system sent (table View_Emails_Enviados): searched by sender and configuration, newest
 ''' first, a page at a time; the chosen ones or those meeting the deletion criteria are deleted.
 ''' </summary>
 Public Class Classe_Emails_Enviados

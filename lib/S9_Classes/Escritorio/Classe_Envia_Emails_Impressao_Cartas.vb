@@ -5,7 +5,7 @@ Imports S9_Classe_Dados
 Imports S9_Excecao.Excecoes.Validacao
 
 ''' <summary>
-''' The letters and mass e-mails (J256, table Configuracoes_Envio_Email_Mala_Direta): a letter kept under its name, its
+''' The letters and mass e-mails (table Configuracoes_Envio_Email_Mala_Direta): a letter kept under its name, its
 ''' RTF text with the codes [Cliente.Campo] that each addressee's customer/supplier fills (any field of the register;
 ''' of the mailing row when the addressee has no customer). The addressees are the mailing list the mailing selection
 ''' wrote (View_Mala_Direta_Manutencao), or one address typed for an e-mail. Each letter is handed to the screen to be

@@ -2,7 +2,7 @@ Imports S9_Ambiente
 Imports S9_Classe_Dados
 
 ''' <summary>
-''' The mailing list (J254, table View_Mala_Direta_Manutencao): listed by name a page at a time, edited in the grid
+''' The mailing list (table View_Mala_Direta_Manutencao): listed by name a page at a time, edited in the grid
 ''' and saved together (Gravar_Lista), chosen rows deleted.
 ''' </summary>
 Public Class Classe_MalaDireta_Manutencao

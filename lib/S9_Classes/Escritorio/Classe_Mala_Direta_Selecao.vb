@@ -9,7 +9,7 @@ Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' The mailing selection (J255): the customers and suppliers that pass the filters chosen (branch, mailing group,
+''' The mailing selection: the customers and suppliers that pass the filters chosen (branch, mailing group,
 ''' city and state, person or company, class, seller, open receivables due in a period, purchases in a period or none
 ''' since a date, products bought or products of the classes, families ... listed) are written to the mailing list
 ''' (View_Mala_Direta_Manutencao), one row per customer or per contact as chosen, and their e-mails gathered in Emails.

@@ -6,7 +6,7 @@ Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' The internal messages between employees (J248). A message (View_Mensagens) has one copy per employee
+''' The internal messages between employees. A message (View_Mensagens) has one copy per employee
 ''' (View_Mensagens_Funcionarios): the sender's in the sent folder, each recipient's in his inbox; each copy keeps its
 ''' folder, read and marked states. The list (Lista) holds the messages of the user's copies in the folder Pasta_Atual.
 ''' </summary>

@@ -7,7 +7,7 @@ Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' The tabs of the cash register movement (Classe_Movimento_Caixa_v2, J070): money and vouchers put in or taken
+''' The tabs of the cash register movement (Classe_Movimento_Caixa_v2): money and vouchers put in or taken
 ''' out (with the accounts they pay or receive, or sent to another register or a bank account), and cheques and
 ''' card slips added to the register or taken from it (to another register, a bank account, or out). Each tab
 ''' writes its part when the movement is confirmed (Gravar).

@@ -8,7 +8,7 @@ Imports S9_Funcoes.Funcoes.Financeiras_Matematicas
 Imports JaltaRio_Funcoes
 
 ''' <summary>
-''' The collection of overdue accounts (J081), as the account and customer screens read it: the collection steps
+''' The collection of overdue accounts, as the account and customer screens read it: the collection steps
 ''' taken on an account (View_Financeiro_Cobranca_Passos, by Ordem_Conta_Pagar, its branch and kind), its history,
 ''' and the summary of the accounts chosen (Resumo).
 ''' The collection screen works on the same rows: each account in collection has one open step (not Concluido),

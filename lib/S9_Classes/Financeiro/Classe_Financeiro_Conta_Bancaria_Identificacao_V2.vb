@@ -6,7 +6,7 @@ Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' The identification of bank entries (screen BankAccountIdentificationScreen, J074): the unidentified bank entries
+''' The identification of bank entries (screen BankAccountIdentificationScreen): the unidentified bank entries
 ''' are searched and chosen first (Controlador_Lancamentos_Nao_Identificados, Lista_Lancamentos_Nao_Identificados_Selecionados),
 ''' then the open receivables they pay (Controlador_Financeiro_Contas, Lista_Financeiro_Contas_Selecionados), of the
 ''' customer chosen (Detalhe_Cli_For). Gravar identifies them; Imprimir prints the entries chosen.

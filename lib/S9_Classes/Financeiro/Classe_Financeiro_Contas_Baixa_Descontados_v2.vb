@@ -5,7 +5,7 @@ Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' The settlement of discounted cheques and invoices (J079, screen Tela_Minha_Lista_Baixa_Descontados): the accounts
+''' The settlement of discounted cheques and invoices (screen Tela_Minha_Lista_Baixa_Descontados): the accounts
 ''' receivable discounted at a bank (Aberto_Descontado, the DESCONTADO the discount leaves) whose debtors paid the bank
 ''' are written off, paid in full on the date of receipt (Data_Quitacao) under the plan of accounts chosen
 ''' (Detalhe_Plano_Contas). Linha holds the value of the accounts chosen (Valor_Base) for the screen to show.

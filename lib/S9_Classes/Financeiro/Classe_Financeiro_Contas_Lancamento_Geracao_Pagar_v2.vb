@@ -6,7 +6,7 @@ Imports S9_Classe_Dados
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' Generation of a supplier's payable installments (J066, screen Tela_Geracao_Contas_Pagar_v2). Gerar_Parcelas adds
+''' Generation of a supplier's payable installments (screen Tela_Geracao_Contas_Pagar_v2). Gerar_Parcelas adds
 ''' to Lista the installments of the branch, supplier, plan of accounts (level 3) and cost center chosen: Valor is the
 ''' whole value split over Qtde_Parcelas (Tipo_Valor 0, the cents left in the last one) or the value of each one
 ''' (Tipo_Valor 1); the first is due on Vencimento_Inicial and the others each month on the day Dia_Prox_Venc (0: the

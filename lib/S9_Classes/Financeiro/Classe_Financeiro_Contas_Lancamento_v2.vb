@@ -7,7 +7,7 @@ Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' The entry of payable or receivable accounts (J062, J063): a new account takes the screen's defaults, is checked
+''' The entry of payable or receivable accounts: a new account takes the screen's defaults, is checked
 ''' before it is written (customer/supplier, plan of accounts, value, dates), may be cancelled with a reason and
 ''' reactivated, and a forecast account may be repeated for the next month. A card receivable falls due the
 ''' administrator's days after its issue.

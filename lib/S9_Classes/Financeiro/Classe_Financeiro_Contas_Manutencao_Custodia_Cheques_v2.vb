@@ -1,6 +1,6 @@
 Imports S9_Ambiente.Enumerador.Financeiro
 
-''' <summary>The cheques sent to a bank in custody (J075), with the bank's charges as a payable.</summary>
+''' <summary>The cheques sent to a bank in custody, with the bank's charges as a payable.</summary>
 Public Class Classe_Financeiro_Contas_Manutencao_Custodia_Cheques_v2
     Inherits Classe_Financeiro_Contas_Manutencao_Desconto_Custodia_v2
 

@@ -1,7 +1,7 @@
 Imports S9_Ambiente.Enumerador.Financeiro
 
 ''' <summary>
-''' The cheques and invoices discounted at a bank (J076): they become discounted (DESCONTADO, the situation the return
+''' The cheques and invoices discounted at a bank: they become discounted (DESCONTADO, the situation the return
 ''' of discounted titles takes), with the bank as their discount supplier, and the bank's charges (Valor_Taxa_Reais;
 ''' Valor_Taxa_Porcentagem is the same in percent of the titles) are taken off what the bank pays for them.
 ''' </summary>

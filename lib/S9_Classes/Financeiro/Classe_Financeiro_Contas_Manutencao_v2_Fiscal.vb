@@ -1,7 +1,7 @@
 Imports S9_Ambiente.Enumerador.Financeiro
 
 ''' <summary>
-''' The receivables maintenance of the fiscal screens (J065): the accounts are settled as in the maintenance; the
+''' The receivables maintenance of the fiscal screens: the accounts are settled as in the maintenance; the
 ''' card payment (TEF) asks the screen through the TEF_* events.
 ''' </summary>
 Public Class Classe_Financeiro_Contas_Manutencao_v2_Fiscal

@@ -6,7 +6,7 @@ Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' One receipt for several accounts of a customer (J086): the receivables of the customer in the branch settled in a
+''' One receipt for several accounts of a customer: the receivables of the customer in the branch settled in a
 ''' receipt period (Efetivados), still open and due in a due-date period (Nao_efetivados), or both, detailed one a
 ''' line or summed up, with the balance still open.
 ''' </summary>

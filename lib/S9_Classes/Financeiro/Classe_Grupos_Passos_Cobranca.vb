@@ -7,7 +7,7 @@ Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' The collection steps of one kind of account (Tipo) in a branch (Detalhe_Filial), J082: the group
+''' The collection steps of one kind of account (Tipo) in a branch (Detalhe_Filial): the group
 ''' (Grupos_Passos_Cobranca) and its steps in order (Lista_Passos, Grupos_Passos_Cobranca_Itens). A step is added
 ''' only after the one before it is configured, up to Quantidade_Maxima_Passos; Gravar_Linha writes the group
 ''' and replaces its steps. Modificado tells the steps changed since they were read (Clona).

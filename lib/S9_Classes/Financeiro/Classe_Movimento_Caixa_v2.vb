@@ -6,7 +6,7 @@ Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' The movement of a cash register (J070): the register of the branch (Detalhe_Filial, Detalhe_Caixa; the
+''' The movement of a cash register: the register of the branch (Detalhe_Filial, Detalhe_Caixa; the
 ''' employee's default one, which he may change only when allowed), what each tab puts in or takes out
 ''' (Controlador_Aba_*, Classe_Caixa_Movimento_v2), and the installments held by the register, which the movement
 ''' may take out of it (Zerar_Aba_Parcelamento); Efetivar_Movimentacao writes it all at once. Fechar_Dia closes the day of a register: everything it holds (money,

@@ -6,7 +6,7 @@ Imports S9_Ambiente.Enumerador.Financeiro
 Imports S9_Classe_Dados
 
 ''' <summary>
-''' The bank reconciliation (screen Tela_Financeiro_Conciliacao_Bancaria, J073): the statement file of a bank account
+''' The bank reconciliation (screen Tela_Financeiro_Conciliacao_Bancaria): the statement file of a bank account
 ''' is read (Le_Arquivo_Extrato_Bancario), the account's recorded entries from a date are read
 ''' (Le_Lancamentos_Bancarios), and the two are matched (Junta_Lancamentos_Bancarios): each statement line takes the
 ''' first recorded entry of the same value and, when both have one, the same document; the entries matched are marked

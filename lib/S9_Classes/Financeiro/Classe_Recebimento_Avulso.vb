@@ -4,7 +4,7 @@ Imports S9_Classe_Dados
 Imports S9_Excecao.Excecoes.Movimento
 
 ''' <summary>
-''' The cashier's receipt of pending sales (J044): the sales of the current branch whose stock was posted and
+''' The cashier's receipt of pending sales: the sales of the current branch whose stock was posted and
 ''' whose payment was not, all of them (Pesquisar), one by its sequence number (Texto_Sequencia,
 ''' Pesquisar_Sequencia) or those of the sequences just delivered (Sequencias, Pesquisar_Saidas_Apos_Entrega).
 ''' The sale chosen (Item_Selecionado) is held by the cashier while being received (Inicia_Checkout /

@@ -7,7 +7,7 @@ Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' A withdrawal (sangria, J071) from a cash register: what it holds (Atualizar_Valores: the money received less
+''' A withdrawal (sangria) from a cash register: what it holds (Atualizar_Valores: the money received less
 ''' paid and less earlier withdrawals, the open card slips and cheques received in it, the vouchers), what is taken
 ''' (Valor_Retirar of the money, and all the slips, cheques or vouchers when Retirar_*), and Confirmar, which writes
 ''' it (table Caixas_Sangria) and moves the slips and cheques to the register withdrawals go to. An employee without

@@ -9,7 +9,7 @@ Imports S9_Utilitarios_Dados
 Imports Tipo_Movimento = S9_Classes.Classe_Consignacoes_Relatorios.Tipos_Movimento_Consignacao
 
 ''' <summary>
-''' The settlement of the goods consigned to a customer (outputs) or by a supplier (inputs), J042. Choosing the
+''' The settlement of the goods consigned to a customer (outputs) or by a supplier (inputs). Choosing the
 ''' customer (Detalhe_Cli_For_Busca) or a product (Prod_Serv_Busca) reads the balance still consigned of each product
 ''' (consigned less sold and returned, Lista); the quantities returned, sold (Efetivada) and consigned again are then
 ''' informed in the grid, by keyboard (Define_Item_Lancamento, Confirma_Item_Lancamento, Cancela_Item_Lancamento) or by

@@ -10,7 +10,7 @@ Imports Tipo_Movimento = S9_Classes.Classe_Consignacoes_Relatorios.Tipos_Movimen
 Namespace Outros.Correcao_Erros.Correcao_Consignacoes
 
     ''' <summary>
-    ''' The consignment correction, J043: the consignments of the party chosen, of outputs (Entrada_Saida Saida) or of
+    ''' The consignment correction: the consignments of the party chosen, of outputs (Entrada_Saida Saida) or of
     ''' inputs (Entrada) as the consignment report tells them, each with its balance; no data links a return or a sale to
     ''' the consignment it settles, so the party's returns and sales of a product count against its oldest consignments.
     ''' Localizar reads them (all, or only those with a balance; those made in the period given) a page at a time;

@@ -7,7 +7,7 @@ Imports S9_Classe_Dados
 Imports S9_Excecao.Excecoes.Validacao
 
 ''' <summary>
-''' The expedition (J056): the items of a sale whose stock is effected are checked out one by one
+''' The expedition: the items of a sale whose stock is effected are checked out one by one
 ''' (read by code, a unit or a whole line at a time, with their serial numbers or lots when the
 ''' sale's operation asks for them at the expedition). An item is checked when its whole quantity
 ''' was read; Confirmar_Item_Conferencia() writes the items checked and, when all are, marks the

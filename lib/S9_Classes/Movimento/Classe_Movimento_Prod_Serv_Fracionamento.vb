@@ -6,7 +6,7 @@ Imports S9_Classe_Dados
 Imports S9_Excecao.Excecoes.Validacao
 
 ''' <summary>
-''' The fractioning of a product in the current branch (J058): a quantity (Qtd) of the product (Ordem_Produto) leaves
+''' The fractioning of a product in the current branch: a quantity (Qtd) of the product (Ordem_Produto) leaves
 ''' the stock in an exit movement and the product it is fractioned into (Produto_Fracionado_Selecionado, one of the
 ''' product's fractionings, table Prod_Serv_Fracionamento) enters it, Qtd times its Quantidade, in an entry movement,
 ''' both made out to the branch's own customer. Fracionar checks the choices and starts the work; Concluido is raised

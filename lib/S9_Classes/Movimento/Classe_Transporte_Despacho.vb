@@ -4,7 +4,7 @@ Imports S9_Ambiente.Enumerador
 Imports S9_Classe_Dados
 
 ''' <summary>
-''' The dispatch of the own vehicles (J050): the trips (View_Transporte_Proprio) that carry sales not
+''' The dispatch of the own vehicles: the trips (View_Transporte_Proprio) that carry sales not
 ''' yet delivered nor returned (View_Movimento_Entrega of the trip without Entregue_Em), with their
 ''' situation (waiting, dispatched). Despachar marks the trips chosen as dispatched; Tem_Todas_NFes
 ''' tells whether every sale they carry has its NF-e authorised.

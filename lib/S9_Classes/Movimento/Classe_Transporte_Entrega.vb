@@ -7,7 +7,7 @@ Imports S9_Ambiente.Enumerador.Movimento
 Imports S9_Classe_Dados
 
 ''' <summary>
-''' The delivery plan of an own-fleet freight (J050): the sales to be delivered by the freight
+''' The delivery plan of an own-fleet freight: the sales to be delivered by the freight
 ''' (Movimento_Entrega.Ordem_Frete, not delivered yet) and its vehicles (View_Transporte_Proprio of
 ''' the freight that are not out on a trip). The user puts the sales in the vehicles
 ''' (View_Movimento_Entrega.Ordem_Transporte); Gravar writes the plan and, when asked, dispatches

@@ -5,7 +5,7 @@ Imports S9_Classe_Dados
 Imports S9_Excecao.Excecoes.Validacao
 
 ''' <summary>
-''' The return of a delivery trip (J051): the sales the vehicle carried (View_Movimento_Entrega of
+''' The return of a delivery trip: the sales the vehicle carried (View_Movimento_Entrega of
 ''' Ordem_Transporte, not returned yet) split into delivered (Lista_Entregue, each with whom it was
 ''' delivered to) and not delivered (Lista_Nao_Entregue, with the reason). Gravar writes the return:
 ''' the delivered ones dated Entregue_Em, the others freed from the trip to be dispatched again.

@@ -5,7 +5,7 @@ Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' Report of the customers' credit limit (J199): the customers with a credit limit, of the class and the customer
+''' Report of the customers' credit limit: the customers with a credit limit, of the class and the customer
 ''' chosen (all when none), each with its limit, what it owes on receivables still open (their value less what was paid
 ''' of them), the accounts apart from the cheques, and what is left of the limit. The accounts counted are those issued
 ''' in the period of Data_Escolhida (the whole period, today, this month, or the dates typed when Personalizado).

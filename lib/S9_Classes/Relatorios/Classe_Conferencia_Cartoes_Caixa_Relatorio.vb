@@ -7,7 +7,7 @@ Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' Check of what a cash register holds (J214): the card slips (credit, debit and voucher cards) and the cheques still
+''' Check of what a cash register holds: the card slips (credit, debit and voucher cards) and the cheques still
 ''' open in the register of the branch chosen (receivable Financeiro_Contas whose Ordem_Caixa is the register), as the
 ''' screen is opened for (Tipo_Relatorio: Cartoes the cards, Cheques the cheques, Caixa both), listed under their card
 ''' administrator (the cheques under their own heading) with the subtotal of each. Pesquisar_Cartoes_Cheques reads them

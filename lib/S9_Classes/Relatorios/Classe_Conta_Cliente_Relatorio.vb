@@ -6,7 +6,7 @@ Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' Report of the customers' tab accounts (J201): the entries of the tab accounts (purchases and returns) made between
+''' Report of the customers' tab accounts: the entries of the tab accounts (purchases and returns) made between
 ''' two dates, of the branch, customer, class of customers and sellers chosen (all when none). Analitico lists each
 ''' entry under its customer (a page each when Quebra_Pagina) with its value, what was paid and what it leaves open;
 ''' Sintetico gives one line per customer with its purchases, returns, what was paid and its balance. The customers

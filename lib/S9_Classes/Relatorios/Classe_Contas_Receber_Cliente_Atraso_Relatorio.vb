@@ -6,7 +6,7 @@ Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' Report of the customers in arrears (J205): the receivables of a branch still open whose due date falls in the
+''' Report of the customers in arrears: the receivables of a branch still open whose due date falls in the
 ''' period and has passed, of the customer, customer class and bank account chosen (all when none), listed under each
 ''' customer with the days late and the customer's total. With a letter written (Texto_Cliente, kept in files by the
 ''' screen) each customer gets the letter with the accounts overdue, one page each, within the letter's margins (M_E,

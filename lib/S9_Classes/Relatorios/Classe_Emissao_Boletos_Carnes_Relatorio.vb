@@ -5,7 +5,7 @@ Imports S9_Classe_Dados
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' The issue of boletos and carnês (screen Tela_Emissao_Boletos_Carnes, J084): the branch, customer and bank account
+''' The issue of boletos and carnês (screen Tela_Emissao_Boletos_Carnes): the branch, customer and bank account
 ''' chosen, what the screen prints (Emissao_Boleto: the boletos of accounts, else the carnês of a customer's
 ''' receivables, Lista_Carnes) and the carnê code printed up to (Ate). Contas_Emitir reads the accounts the slips are
 ''' printed of, Texto_Boletos the text they carry.

@@ -7,7 +7,7 @@ Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' The issue of bar code payment booklets (screen Tela_Emissao_Carne_Codigo_Barras, J085): the open installments to
+''' The issue of bar code payment booklets (screen Tela_Emissao_Carne_Codigo_Barras): the open installments to
 ''' receive of the kind Carnê, of the branch and customer chosen, due in the period chosen (Utiliza_Data) or of the
 ''' sale of the sequence given, each booklet (the installments of one sale or account) numbered "n/total", with the
 ''' code its bar code carries (the account's key, as the cashier reads it back). Pesquisar_Emissao_Carne_Codigo_Barras

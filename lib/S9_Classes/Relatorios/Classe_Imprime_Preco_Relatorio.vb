@@ -8,7 +8,7 @@ Imports S9_Excecao.Excecoes.Validacao
 Imports S9_Utilitarios_Dados
 
 ''' <summary>
-''' The price lists (J017): layouts saved by name (Configuracao_Imprimir_Precos) with their paper, the space between
+''' The price lists: layouts saved by name (Configuracao_Imprimir_Precos) with their paper, the space between
 ''' their columns and the columns they print in order (Lista_Tela_Selecionados): fields of the product (Campos_Basicos,
 ''' Campos_Avancados) and the prices of up to five price tables (Lista_Tabelas). Gera_Query_Precos reads the products
 ''' of the filters (Detalhe_* and the options) with their prices in those tables and prints them through the report

@@ -7,7 +7,7 @@ Imports S9_Classe_Dados
 Imports S9_Excecao.Excecoes.Validacao
 
 ''' <summary>
-''' The mailing labels printed from a layout (J188): the addressees of the mailing list (View_Mala_Direta_Manutencao) in
+''' The mailing labels printed from a layout: the addressees of the mailing list (View_Mala_Direta_Manutencao) in
 ''' the order chosen, one label each up to the quantity asked, each laid out by a mass address label layout
 ''' (Transportadora_Em_Massa: its customer and branch fields) and opened in the report preview.
 ''' </summary>

@@ -4,7 +4,7 @@ Imports S9_Ambiente
 Imports S9_Classe_Dados
 
 ''' <summary>
-''' The checkout scale of this computer (J263): its model, serial port and speed, kept per branch and computer as
+''' The checkout scale of this computer: its model, serial port and speed, kept per branch and computer as
 ''' settings (Classe_Configuracoes_Filtros). The scales answer the weight request (ENQ) with STX, the weight in grams
 ''' as five digits and ETX; instead of digits, I (unstable), N (negative) or S (overload).
 ''' </summary>
