@@ -7,7 +7,7 @@ Public Class JaltaRioBotaoImagem
     Public Shared ReadOnly CabecalhoTemplateProperty As DependencyProperty = DependencyProperty.Register("CabecalhoTemplate", GetType(Object), GetType(JaltaRioBotaoImagem))
     Public Property CabecalhoTemplate As Object
         Get
-            Return CType(GetValue(CabecalhoTemplateProperty), Object)
+            Return GetValue(CabecalhoTemplateProperty)
         End Get
         Set(value As Object)
             SetValue(CabecalhoTemplateProperty, value)
@@ -17,7 +17,7 @@ Public Class JaltaRioBotaoImagem
     Public Shared ReadOnly ImageSource_NuloProperty As DependencyProperty = DependencyProperty.Register("ImageSource_Nulo", GetType(Object), GetType(JaltaRioBotaoImagem))
     Public Property ImageSource_Nulo As Object
         Get
-            Return CType(GetValue(ImageSource_NuloProperty), Object)
+            Return GetValue(ImageSource_NuloProperty)
         End Get
         Set(value As Object)
             SetValue(ImageSource_NuloProperty, value)
@@ -27,7 +27,7 @@ Public Class JaltaRioBotaoImagem
     Public Shared ReadOnly ImageSource_Nao_NuloProperty As DependencyProperty = DependencyProperty.Register("ImageSource_Nao_Nulo", GetType(Object), GetType(JaltaRioBotaoImagem))
     Public Property ImageSource_Nao_Nulo As Object
         Get
-            Return CType(GetValue(ImageSource_Nao_NuloProperty), Object)
+            Return GetValue(ImageSource_Nao_NuloProperty)
         End Get
         Set(value As Object)
             SetValue(ImageSource_Nao_NuloProperty, value)

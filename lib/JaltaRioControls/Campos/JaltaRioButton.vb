@@ -157,7 +157,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly ImagemProperty As DependencyProperty = DependencyProperty.Register("Imagem", GetType(Object), GetType(JaltaRioButton), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioButton).Mostrar_Imagem(e.NewValue)))
     Public Property Imagem As Object
         Get
-            Return CType(GetValue(ImagemProperty), Object)
+            Return GetValue(ImagemProperty)
         End Get
         Set(value As Object)
             SetValue(ImagemProperty, value)
@@ -197,7 +197,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly IconeProperty As DependencyProperty = DependencyProperty.Register("Icone", GetType(Object), GetType(JaltaRioButton))
     Public Property Icone As Object
         Get
-            Return CType(GetValue(IconeProperty), Object)
+            Return GetValue(IconeProperty)
         End Get
         Set(value As Object)
             SetValue(IconeProperty, value)
@@ -367,7 +367,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly Classe_SharpProperty As DependencyProperty = DependencyProperty.Register("Classe_Sharp", GetType(Object), GetType(JaltaRioButton))
     Public Property Classe_Sharp As Object
         Get
-            Return CType(GetValue(Classe_SharpProperty), Object)
+            Return GetValue(Classe_SharpProperty)
         End Get
         Set(value As Object)
             SetValue(Classe_SharpProperty, value)
@@ -377,7 +377,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly Cor_BotaoProperty As DependencyProperty = DependencyProperty.Register("Cor_Botao", GetType(Object), GetType(JaltaRioButton))
     Public Property Cor_Botao As Object
         Get
-            Return CType(GetValue(Cor_BotaoProperty), Object)
+            Return GetValue(Cor_BotaoProperty)
         End Get
         Set(value As Object)
             SetValue(Cor_BotaoProperty, value)
@@ -457,7 +457,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly GrupoProperty As DependencyProperty = DependencyProperty.Register("Grupo", GetType(Object), GetType(JaltaRioButton))
     Public Property Grupo As Object
         Get
-            Return CType(GetValue(GrupoProperty), Object)
+            Return GetValue(GrupoProperty)
         End Get
         Set(value As Object)
             SetValue(GrupoProperty, value)
@@ -697,7 +697,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly ImageProperty As DependencyProperty = DependencyProperty.Register("Image", GetType(Object), GetType(JaltaRioButton))
     Public Property Image As Object
         Get
-            Return CType(GetValue(ImageProperty), Object)
+            Return GetValue(ImageProperty)
         End Get
         Set(value As Object)
             SetValue(ImageProperty, value)
@@ -707,7 +707,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly Bind_EnabledProperty As DependencyProperty = DependencyProperty.Register("Bind_Enabled", GetType(Object), GetType(JaltaRioButton))
     Public Property Bind_Enabled As Object
         Get
-            Return CType(GetValue(Bind_EnabledProperty), Object)
+            Return GetValue(Bind_EnabledProperty)
         End Get
         Set(value As Object)
             SetValue(Bind_EnabledProperty, value)
@@ -857,7 +857,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly IconSourceProperty As DependencyProperty = DependencyProperty.Register("IconSource", GetType(Object), GetType(JaltaRioButton))
     Public Property IconSource As Object
         Get
-            Return CType(GetValue(IconSourceProperty), Object)
+            Return GetValue(IconSourceProperty)
         End Get
         Set(value As Object)
             SetValue(IconSourceProperty, value)
@@ -957,7 +957,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly ComandoProperty As DependencyProperty = DependencyProperty.Register("Comando", GetType(Object), GetType(JaltaRioButton))
     Public Property Comando As Object
         Get
-            Return CType(GetValue(ComandoProperty), Object)
+            Return GetValue(ComandoProperty)
         End Get
         Set(value As Object)
             SetValue(ComandoProperty, value)
@@ -977,7 +977,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly Cor_PrimariaProperty As DependencyProperty = DependencyProperty.Register("Cor_Primaria", GetType(Object), GetType(JaltaRioButton))
     Public Property Cor_Primaria As Object
         Get
-            Return CType(GetValue(Cor_PrimariaProperty), Object)
+            Return GetValue(Cor_PrimariaProperty)
         End Get
         Set(value As Object)
             SetValue(Cor_PrimariaProperty, value)
@@ -1007,7 +1007,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly PadrãoProperty As DependencyProperty = DependencyProperty.Register("Padrão", GetType(Object), GetType(JaltaRioButton))
     Public Property Padrão As Object
         Get
-            Return CType(GetValue(PadrãoProperty), Object)
+            Return GetValue(PadrãoProperty)
         End Get
         Set(value As Object)
             SetValue(PadrãoProperty, value)
@@ -1017,7 +1017,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly AdicionaLarguraTextoProperty As DependencyProperty = DependencyProperty.Register("AdicionaLarguraTexto", GetType(Object), GetType(JaltaRioButton))
     Public Property AdicionaLarguraTexto As Object
         Get
-            Return CType(GetValue(AdicionaLarguraTextoProperty), Object)
+            Return GetValue(AdicionaLarguraTextoProperty)
         End Get
         Set(value As Object)
             SetValue(AdicionaLarguraTextoProperty, value)
@@ -1027,7 +1027,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly Elemento_1Property As DependencyProperty = DependencyProperty.Register("Elemento_1", GetType(Object), GetType(JaltaRioButton))
     Public Property Elemento_1 As Object
         Get
-            Return CType(GetValue(Elemento_1Property), Object)
+            Return GetValue(Elemento_1Property)
         End Get
         Set(value As Object)
             SetValue(Elemento_1Property, value)
@@ -1037,7 +1037,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly ButtonBase_IsPressedProperty As DependencyProperty = DependencyProperty.Register("ButtonBase_IsPressed", GetType(Object), GetType(JaltaRioButton))
     Public Property ButtonBase_IsPressed As Object
         Get
-            Return CType(GetValue(ButtonBase_IsPressedProperty), Object)
+            Return GetValue(ButtonBase_IsPressedProperty)
         End Get
         Set(value As Object)
             SetValue(ButtonBase_IsPressedProperty, value)
@@ -1047,7 +1047,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly ButtonBase_IsDefaultedProperty As DependencyProperty = DependencyProperty.Register("ButtonBase_IsDefaulted", GetType(Object), GetType(JaltaRioButton))
     Public Property ButtonBase_IsDefaulted As Object
         Get
-            Return CType(GetValue(ButtonBase_IsDefaultedProperty), Object)
+            Return GetValue(ButtonBase_IsDefaultedProperty)
         End Get
         Set(value As Object)
             SetValue(ButtonBase_IsDefaultedProperty, value)
@@ -1067,7 +1067,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly Nome_ButtonBaseProperty As DependencyProperty = DependencyProperty.Register("Nome_ButtonBase", GetType(Object), GetType(JaltaRioButton))
     Public Property Nome_ButtonBase As Object
         Get
-            Return CType(GetValue(Nome_ButtonBaseProperty), Object)
+            Return GetValue(Nome_ButtonBaseProperty)
         End Get
         Set(value As Object)
             SetValue(Nome_ButtonBaseProperty, value)
@@ -1077,7 +1077,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly JaltaRio_IgnoraAtalhoProperty As DependencyProperty = DependencyProperty.Register("JaltaRio_IgnoraAtalho", GetType(Object), GetType(JaltaRioButton))
     Public Property JaltaRio_IgnoraAtalho As Object
         Get
-            Return CType(GetValue(JaltaRio_IgnoraAtalhoProperty), Object)
+            Return GetValue(JaltaRio_IgnoraAtalhoProperty)
         End Get
         Set(value As Object)
             SetValue(JaltaRio_IgnoraAtalhoProperty, value)
@@ -1087,7 +1087,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly Path_GridVisivelProperty As DependencyProperty = DependencyProperty.Register("Path_GridVisivel", GetType(Object), GetType(JaltaRioButton))
     Public Property Path_GridVisivel As Object
         Get
-            Return CType(GetValue(Path_GridVisivelProperty), Object)
+            Return GetValue(Path_GridVisivelProperty)
         End Get
         Set(value As Object)
             SetValue(Path_GridVisivelProperty, value)
@@ -1097,7 +1097,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly JaltaRio_Limite_DataProperty As DependencyProperty = DependencyProperty.Register("JaltaRio_Limite_Data", GetType(Object), GetType(JaltaRioButton))
     Public Property JaltaRio_Limite_Data As Object
         Get
-            Return CType(GetValue(JaltaRio_Limite_DataProperty), Object)
+            Return GetValue(JaltaRio_Limite_DataProperty)
         End Get
         Set(value As Object)
             SetValue(JaltaRio_Limite_DataProperty, value)
@@ -1107,7 +1107,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly TextoVisivelProperty As DependencyProperty = DependencyProperty.Register("TextoVisivel", GetType(Object), GetType(JaltaRioButton))
     Public Property TextoVisivel As Object
         Get
-            Return CType(GetValue(TextoVisivelProperty), Object)
+            Return GetValue(TextoVisivelProperty)
         End Get
         Set(value As Object)
             SetValue(TextoVisivelProperty, value)
@@ -1127,7 +1127,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly Foco_Proximo_ControleProperty As DependencyProperty = DependencyProperty.Register("Foco_Proximo_Controle", GetType(Object), GetType(JaltaRioButton))
     Public Property Foco_Proximo_Controle As Object
         Get
-            Return CType(GetValue(Foco_Proximo_ControleProperty), Object)
+            Return GetValue(Foco_Proximo_ControleProperty)
         End Get
         Set(value As Object)
             SetValue(Foco_Proximo_ControleProperty, value)
@@ -1137,7 +1137,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly Foco_Controle_AnteriorProperty As DependencyProperty = DependencyProperty.Register("Foco_Controle_Anterior", GetType(Object), GetType(JaltaRioButton))
     Public Property Foco_Controle_Anterior As Object
         Get
-            Return CType(GetValue(Foco_Controle_AnteriorProperty), Object)
+            Return GetValue(Foco_Controle_AnteriorProperty)
         End Get
         Set(value As Object)
             SetValue(Foco_Controle_AnteriorProperty, value)
@@ -1207,7 +1207,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly ImagemSourceProperty As DependencyProperty = DependencyProperty.Register("ImagemSource", GetType(Object), GetType(JaltaRioButton))
     Public Property ImagemSource As Object
         Get
-            Return CType(GetValue(ImagemSourceProperty), Object)
+            Return GetValue(ImagemSourceProperty)
         End Get
         Set(value As Object)
             SetValue(ImagemSourceProperty, value)
@@ -1217,7 +1217,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly MouseDoubleClickEnableProperty As DependencyProperty = DependencyProperty.Register("MouseDoubleClickEnable", GetType(Object), GetType(JaltaRioButton))
     Public Property MouseDoubleClickEnable As Object
         Get
-            Return CType(GetValue(MouseDoubleClickEnableProperty), Object)
+            Return GetValue(MouseDoubleClickEnableProperty)
         End Get
         Set(value As Object)
             SetValue(MouseDoubleClickEnableProperty, value)
@@ -1227,7 +1227,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly Cor_BackgroundProperty As DependencyProperty = DependencyProperty.Register("Cor_Background", GetType(Object), GetType(JaltaRioButton))
     Public Property Cor_Background As Object
         Get
-            Return CType(GetValue(Cor_BackgroundProperty), Object)
+            Return GetValue(Cor_BackgroundProperty)
         End Get
         Set(value As Object)
             SetValue(Cor_BackgroundProperty, value)
@@ -1237,7 +1237,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly Cor_Background_FocusProperty As DependencyProperty = DependencyProperty.Register("Cor_Background_Focus", GetType(Object), GetType(JaltaRioButton))
     Public Property Cor_Background_Focus As Object
         Get
-            Return CType(GetValue(Cor_Background_FocusProperty), Object)
+            Return GetValue(Cor_Background_FocusProperty)
         End Get
         Set(value As Object)
             SetValue(Cor_Background_FocusProperty, value)
@@ -1247,7 +1247,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly Cor_Background_MouseOVerProperty As DependencyProperty = DependencyProperty.Register("Cor_Background_MouseOVer", GetType(Object), GetType(JaltaRioButton))
     Public Property Cor_Background_MouseOVer As Object
         Get
-            Return CType(GetValue(Cor_Background_MouseOVerProperty), Object)
+            Return GetValue(Cor_Background_MouseOVerProperty)
         End Get
         Set(value As Object)
             SetValue(Cor_Background_MouseOVerProperty, value)
@@ -1257,7 +1257,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly Cor_Background_PressionadoProperty As DependencyProperty = DependencyProperty.Register("Cor_Background_Pressionado", GetType(Object), GetType(JaltaRioButton))
     Public Property Cor_Background_Pressionado As Object
         Get
-            Return CType(GetValue(Cor_Background_PressionadoProperty), Object)
+            Return GetValue(Cor_Background_PressionadoProperty)
         End Get
         Set(value As Object)
             SetValue(Cor_Background_PressionadoProperty, value)
@@ -1267,7 +1267,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly Cor_Texto_BotaoProperty As DependencyProperty = DependencyProperty.Register("Cor_Texto_Botao", GetType(Object), GetType(JaltaRioButton))
     Public Property Cor_Texto_Botao As Object
         Get
-            Return CType(GetValue(Cor_Texto_BotaoProperty), Object)
+            Return GetValue(Cor_Texto_BotaoProperty)
         End Get
         Set(value As Object)
             SetValue(Cor_Texto_BotaoProperty, value)
@@ -1317,7 +1317,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly IconProperty As DependencyProperty = DependencyProperty.Register("Icon", GetType(Object), GetType(JaltaRioButton))
     Public Property Icon As Object
         Get
-            Return CType(GetValue(IconProperty), Object)
+            Return GetValue(IconProperty)
         End Get
         Set(value As Object)
             SetValue(IconProperty, value)
@@ -1347,7 +1347,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly PulsarTeclasProperty As DependencyProperty = DependencyProperty.Register("PulsarTeclas", GetType(Object), GetType(JaltaRioButton))
     Public Property PulsarTeclas As Object
         Get
-            Return CType(GetValue(PulsarTeclasProperty), Object)
+            Return GetValue(PulsarTeclasProperty)
         End Get
         Set(value As Object)
             SetValue(PulsarTeclasProperty, value)
@@ -1387,7 +1387,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly Cor_Fonte_InferiorProperty As DependencyProperty = DependencyProperty.Register("Cor_Fonte_Inferior", GetType(Object), GetType(JaltaRioButton))
     Public Property Cor_Fonte_Inferior As Object
         Get
-            Return CType(GetValue(Cor_Fonte_InferiorProperty), Object)
+            Return GetValue(Cor_Fonte_InferiorProperty)
         End Get
         Set(value As Object)
             SetValue(Cor_Fonte_InferiorProperty, value)
@@ -1397,7 +1397,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly Cor_Normal_FonteProperty As DependencyProperty = DependencyProperty.Register("Cor_Normal_Fonte", GetType(Object), GetType(JaltaRioButton))
     Public Property Cor_Normal_Fonte As Object
         Get
-            Return CType(GetValue(Cor_Normal_FonteProperty), Object)
+            Return GetValue(Cor_Normal_FonteProperty)
         End Get
         Set(value As Object)
             SetValue(Cor_Normal_FonteProperty, value)
@@ -1407,7 +1407,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly Cor_Fonte_SuperiorProperty As DependencyProperty = DependencyProperty.Register("Cor_Fonte_Superior", GetType(Object), GetType(JaltaRioButton))
     Public Property Cor_Fonte_Superior As Object
         Get
-            Return CType(GetValue(Cor_Fonte_SuperiorProperty), Object)
+            Return GetValue(Cor_Fonte_SuperiorProperty)
         End Get
         Set(value As Object)
             SetValue(Cor_Fonte_SuperiorProperty, value)
@@ -1427,7 +1427,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly Imagem_IconeProperty As DependencyProperty = DependencyProperty.Register("Imagem_Icone", GetType(Object), GetType(JaltaRioButton))
     Public Property Imagem_Icone As Object
         Get
-            Return CType(GetValue(Imagem_IconeProperty), Object)
+            Return GetValue(Imagem_IconeProperty)
         End Get
         Set(value As Object)
             SetValue(Imagem_IconeProperty, value)
@@ -1487,7 +1487,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly VersaoShopProperty As DependencyProperty = DependencyProperty.Register("VersaoShop", GetType(Object), GetType(JaltaRioButton))
     Public Property VersaoShop As Object
         Get
-            Return CType(GetValue(VersaoShopProperty), Object)
+            Return GetValue(VersaoShopProperty)
         End Get
         Set(value As Object)
             SetValue(VersaoShopProperty, value)
@@ -1507,7 +1507,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly B_IconeProperty As DependencyProperty = DependencyProperty.Register("B_Icone", GetType(Object), GetType(JaltaRioButton))
     Public Property B_Icone As Object
         Get
-            Return CType(GetValue(B_IconeProperty), Object)
+            Return GetValue(B_IconeProperty)
         End Get
         Set(value As Object)
             SetValue(B_IconeProperty, value)
@@ -1517,7 +1517,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly B_CorProperty As DependencyProperty = DependencyProperty.Register("B_Cor", GetType(Object), GetType(JaltaRioButton))
     Public Property B_Cor As Object
         Get
-            Return CType(GetValue(B_CorProperty), Object)
+            Return GetValue(B_CorProperty)
         End Get
         Set(value As Object)
             SetValue(B_CorProperty, value)
@@ -1537,7 +1537,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly SomenteLeituraProperty As DependencyProperty = DependencyProperty.Register("SomenteLeitura", GetType(Object), GetType(JaltaRioButton))
     Public Property SomenteLeitura As Object
         Get
-            Return CType(GetValue(SomenteLeituraProperty), Object)
+            Return GetValue(SomenteLeituraProperty)
         End Get
         Set(value As Object)
             SetValue(SomenteLeituraProperty, value)
@@ -1597,7 +1597,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly EstiloBaseProperty As DependencyProperty = DependencyProperty.Register("EstiloBase", GetType(Object), GetType(JaltaRioButton))
     Public Property EstiloBase As Object
         Get
-            Return CType(GetValue(EstiloBaseProperty), Object)
+            Return GetValue(EstiloBaseProperty)
         End Get
         Set(value As Object)
             SetValue(EstiloBaseProperty, value)
@@ -1887,7 +1887,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly Border_RadiusProperty As DependencyProperty = DependencyProperty.Register("Border_Radius", GetType(Object), GetType(JaltaRioButton))
     Public Property Border_Radius As Object
         Get
-            Return CType(GetValue(Border_RadiusProperty), Object)
+            Return GetValue(Border_RadiusProperty)
         End Get
         Set(value As Object)
             SetValue(Border_RadiusProperty, value)
@@ -1897,7 +1897,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly Cor_HoverProperty As DependencyProperty = DependencyProperty.Register("Cor_Hover", GetType(Object), GetType(JaltaRioButton))
     Public Property Cor_Hover As Object
         Get
-            Return CType(GetValue(Cor_HoverProperty), Object)
+            Return GetValue(Cor_HoverProperty)
         End Get
         Set(value As Object)
             SetValue(Cor_HoverProperty, value)
@@ -1907,7 +1907,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly Cor_Posterior_HoverProperty As DependencyProperty = DependencyProperty.Register("Cor_Posterior_Hover", GetType(Object), GetType(JaltaRioButton))
     Public Property Cor_Posterior_Hover As Object
         Get
-            Return CType(GetValue(Cor_Posterior_HoverProperty), Object)
+            Return GetValue(Cor_Posterior_HoverProperty)
         End Get
         Set(value As Object)
             SetValue(Cor_Posterior_HoverProperty, value)
@@ -1917,7 +1917,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly Cor_Borda_HoverProperty As DependencyProperty = DependencyProperty.Register("Cor_Borda_Hover", GetType(Object), GetType(JaltaRioButton))
     Public Property Cor_Borda_Hover As Object
         Get
-            Return CType(GetValue(Cor_Borda_HoverProperty), Object)
+            Return GetValue(Cor_Borda_HoverProperty)
         End Get
         Set(value As Object)
             SetValue(Cor_Borda_HoverProperty, value)
@@ -1927,7 +1927,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly Cor_PressProperty As DependencyProperty = DependencyProperty.Register("Cor_Press", GetType(Object), GetType(JaltaRioButton))
     Public Property Cor_Press As Object
         Get
-            Return CType(GetValue(Cor_PressProperty), Object)
+            Return GetValue(Cor_PressProperty)
         End Get
         Set(value As Object)
             SetValue(Cor_PressProperty, value)
@@ -1937,7 +1937,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly Cor_Posterior_PressProperty As DependencyProperty = DependencyProperty.Register("Cor_Posterior_Press", GetType(Object), GetType(JaltaRioButton))
     Public Property Cor_Posterior_Press As Object
         Get
-            Return CType(GetValue(Cor_Posterior_PressProperty), Object)
+            Return GetValue(Cor_Posterior_PressProperty)
         End Get
         Set(value As Object)
             SetValue(Cor_Posterior_PressProperty, value)
@@ -1947,7 +1947,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly Cor_Borda_PressProperty As DependencyProperty = DependencyProperty.Register("Cor_Borda_Press", GetType(Object), GetType(JaltaRioButton))
     Public Property Cor_Borda_Press As Object
         Get
-            Return CType(GetValue(Cor_Borda_PressProperty), Object)
+            Return GetValue(Cor_Borda_PressProperty)
         End Get
         Set(value As Object)
             SetValue(Cor_Borda_PressProperty, value)
@@ -1957,7 +1957,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly StylesProperty As DependencyProperty = DependencyProperty.Register("Styles", GetType(Object), GetType(JaltaRioButton))
     Public Property Styles As Object
         Get
-            Return CType(GetValue(StylesProperty), Object)
+            Return GetValue(StylesProperty)
         End Get
         Set(value As Object)
             SetValue(StylesProperty, value)
@@ -1967,7 +1967,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly Icone_GrandeProperty As DependencyProperty = DependencyProperty.Register("Icone_Grande", GetType(Object), GetType(JaltaRioButton))
     Public Property Icone_Grande As Object
         Get
-            Return CType(GetValue(Icone_GrandeProperty), Object)
+            Return GetValue(Icone_GrandeProperty)
         End Get
         Set(value As Object)
             SetValue(Icone_GrandeProperty, value)
@@ -1977,7 +1977,7 @@ Public Class JaltaRioButton
     Public Shared ReadOnly MenuProperty As DependencyProperty = DependencyProperty.Register("Menu", GetType(Object), GetType(JaltaRioButton))
     Public Property Menu As Object
         Get
-            Return CType(GetValue(MenuProperty), Object)
+            Return GetValue(MenuProperty)
         End Get
         Set(value As Object)
             SetValue(MenuProperty, value)

@@ -212,7 +212,7 @@ Public Class JaltaRioButton_Gravar
     Public Shared ReadOnly Validacao_CondicoesProperty As DependencyProperty = DependencyProperty.Register("Validacao_Condicoes", GetType(Object), GetType(JaltaRioButton_Gravar))
     Public Property Validacao_Condicoes As Object
         Get
-            Return CType(GetValue(Validacao_CondicoesProperty), Object)
+            Return GetValue(Validacao_CondicoesProperty)
         End Get
         Set(value As Object)
             SetValue(Validacao_CondicoesProperty, value)

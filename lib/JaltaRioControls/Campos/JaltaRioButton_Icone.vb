@@ -7,7 +7,7 @@ Public Class JaltaRioButton_Icone
     Public Shared ReadOnly Tamanho_IconeProperty As DependencyProperty = DependencyProperty.Register("Tamanho_Icone", GetType(Object), GetType(JaltaRioButton_Icone))
     Public Property Tamanho_Icone As Object
         Get
-            Return CType(GetValue(Tamanho_IconeProperty), Object)
+            Return GetValue(Tamanho_IconeProperty)
         End Get
         Set(value As Object)
             SetValue(Tamanho_IconeProperty, value)

@@ -162,7 +162,7 @@ Public Class JaltaRioCheckBox
     Public Shared ReadOnly SomenteLeituraProperty As DependencyProperty = DependencyProperty.Register("SomenteLeitura", GetType(Object), GetType(JaltaRioCheckBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, CheckBox).IsHitTestVisible = Not Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
     Public Property SomenteLeitura As Object
         Get
-            Return CType(GetValue(SomenteLeituraProperty), Object)
+            Return GetValue(SomenteLeituraProperty)
         End Get
         Set(value As Object)
             SetValue(SomenteLeituraProperty, value)
@@ -232,7 +232,7 @@ Public Class JaltaRioCheckBox
     Public Shared ReadOnly StyleCheckBoxProperty As DependencyProperty = DependencyProperty.Register("StyleCheckBox", GetType(Object), GetType(JaltaRioCheckBox))
     Public Property StyleCheckBox As Object
         Get
-            Return CType(GetValue(StyleCheckBoxProperty), Object)
+            Return GetValue(StyleCheckBoxProperty)
         End Get
         Set(value As Object)
             SetValue(StyleCheckBoxProperty, value)
@@ -242,7 +242,7 @@ Public Class JaltaRioCheckBox
     Public Shared ReadOnly CheckedColorProperty As DependencyProperty = DependencyProperty.Register("CheckedColor", GetType(Object), GetType(JaltaRioCheckBox))
     Public Property CheckedColor As Object
         Get
-            Return CType(GetValue(CheckedColorProperty), Object)
+            Return GetValue(CheckedColorProperty)
         End Get
         Set(value As Object)
             SetValue(CheckedColorProperty, value)
@@ -252,7 +252,7 @@ Public Class JaltaRioCheckBox
     Public Shared ReadOnly UncheckedColorProperty As DependencyProperty = DependencyProperty.Register("UncheckedColor", GetType(Object), GetType(JaltaRioCheckBox))
     Public Property UncheckedColor As Object
         Get
-            Return CType(GetValue(UncheckedColorProperty), Object)
+            Return GetValue(UncheckedColorProperty)
         End Get
         Set(value As Object)
             SetValue(UncheckedColorProperty, value)
@@ -382,7 +382,7 @@ Public Class JaltaRioCheckBox
     Public Shared ReadOnly SelecionadoProperty As DependencyProperty = DependencyProperty.Register("Selecionado", GetType(Object), GetType(JaltaRioCheckBox))
     Public Property Selecionado As Object
         Get
-            Return CType(GetValue(SelecionadoProperty), Object)
+            Return GetValue(SelecionadoProperty)
         End Get
         Set(value As Object)
             SetValue(SelecionadoProperty, value)
@@ -392,7 +392,7 @@ Public Class JaltaRioCheckBox
     Public Shared ReadOnly Template_CheckBox_Padrao_TransparenteProperty As DependencyProperty = DependencyProperty.Register("Template_CheckBox_Padrao_Transparente", GetType(Object), GetType(JaltaRioCheckBox))
     Public Property Template_CheckBox_Padrao_Transparente As Object
         Get
-            Return CType(GetValue(Template_CheckBox_Padrao_TransparenteProperty), Object)
+            Return GetValue(Template_CheckBox_Padrao_TransparenteProperty)
         End Get
         Set(value As Object)
             SetValue(Template_CheckBox_Padrao_TransparenteProperty, value)
@@ -482,7 +482,7 @@ Public Class JaltaRioCheckBox
     Public Shared ReadOnly LabelStyleProperty As DependencyProperty = DependencyProperty.Register("LabelStyle", GetType(Object), GetType(JaltaRioCheckBox))
     Public Property LabelStyle As Object
         Get
-            Return CType(GetValue(LabelStyleProperty), Object)
+            Return GetValue(LabelStyleProperty)
         End Get
         Set(value As Object)
             SetValue(LabelStyleProperty, value)
@@ -504,7 +504,7 @@ Public Class JaltaRioCheckBox
         New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, Sub(d, e) If e.NewValue IsNot Nothing Then CType(d, JaltaRioCheckBox).IsChecked = CBool(e.NewValue)))
     Public Property Binding As Object
         Get
-            Return CType(GetValue(BindingProperty), Object)
+            Return GetValue(BindingProperty)
         End Get
         Set(value As Object)
             SetValue(BindingProperty, value)
@@ -554,7 +554,7 @@ Public Class JaltaRioCheckBox
     Public Shared ReadOnly Proxima_Tecla_EnterProperty As DependencyProperty = DependencyProperty.Register("Proxima_Tecla_Enter", GetType(Object), GetType(JaltaRioCheckBox))
     Public Property Proxima_Tecla_Enter As Object
         Get
-            Return CType(GetValue(Proxima_Tecla_EnterProperty), Object)
+            Return GetValue(Proxima_Tecla_EnterProperty)
         End Get
         Set(value As Object)
             SetValue(Proxima_Tecla_EnterProperty, value)
@@ -664,7 +664,7 @@ Public Class JaltaRioCheckBox
     Public Shared ReadOnly Classe_DadosProperty As DependencyProperty = DependencyProperty.Register("Classe_Dados", GetType(Object), GetType(JaltaRioCheckBox))
     Public Property Classe_Dados As Object
         Get
-            Return CType(GetValue(Classe_DadosProperty), Object)
+            Return GetValue(Classe_DadosProperty)
         End Get
         Set(value As Object)
             SetValue(Classe_DadosProperty, value)
@@ -706,7 +706,7 @@ Public Class JaltaRioCheckBox
         New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, Sub(d, e) If e.NewValue IsNot Nothing Then CType(d, JaltaRioCheckBox).IsChecked = CBool(e.NewValue)))
     Public Property Binding_Propriedade_Dependencia As Object
         Get
-            Return CType(GetValue(Binding_Propriedade_DependenciaProperty), Object)
+            Return GetValue(Binding_Propriedade_DependenciaProperty)
         End Get
         Set(value As Object)
             SetValue(Binding_Propriedade_DependenciaProperty, value)
@@ -776,7 +776,7 @@ Public Class JaltaRioCheckBox
     Public Shared ReadOnly Check_State_TypeProperty As DependencyProperty = DependencyProperty.Register("Check_State_Type", GetType(Object), GetType(JaltaRioCheckBox))
     Public Property Check_State_Type As Object
         Get
-            Return CType(GetValue(Check_State_TypeProperty), Object)
+            Return GetValue(Check_State_TypeProperty)
         End Get
         Set(value As Object)
             SetValue(Check_State_TypeProperty, value)
@@ -796,7 +796,7 @@ Public Class JaltaRioCheckBox
     Public Shared ReadOnly JaltaRioParametersProperty As DependencyProperty = DependencyProperty.Register("JaltaRioParameters", GetType(Object), GetType(JaltaRioCheckBox))
     Public Property JaltaRioParameters As Object
         Get
-            Return CType(GetValue(JaltaRioParametersProperty), Object)
+            Return GetValue(JaltaRioParametersProperty)
         End Get
         Set(value As Object)
             SetValue(JaltaRioParametersProperty, value)

@@ -281,7 +281,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly Detalhe_Tabela_PaiProperty As DependencyProperty = DependencyProperty.Register("Detalhe_Tabela_Pai", GetType(Object), GetType(JaltaRioComboBox))
     Public Property Detalhe_Tabela_Pai As Object
         Get
-            Return CType(GetValue(Detalhe_Tabela_PaiProperty), Object)
+            Return GetValue(Detalhe_Tabela_PaiProperty)
         End Get
         Set(value As Object)
             SetValue(Detalhe_Tabela_PaiProperty, value)
@@ -291,7 +291,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly EnabledProperty As DependencyProperty = DependencyProperty.Register("Enabled", GetType(Object), GetType(JaltaRioComboBox))
     Public Property Enabled As Object
         Get
-            Return CType(GetValue(EnabledProperty), Object)
+            Return GetValue(EnabledProperty)
         End Get
         Set(value As Object)
             SetValue(EnabledProperty, value)
@@ -301,7 +301,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly ListaProperty As DependencyProperty = DependencyProperty.Register("Lista", GetType(Object), GetType(JaltaRioComboBox), New PropertyMetadata(Nothing, AddressOf Lista_Mudou))
     Public Property Lista As Object
         Get
-            Return CType(GetValue(ListaProperty), Object)
+            Return GetValue(ListaProperty)
         End Get
         Set(value As Object)
             SetValue(ListaProperty, value)
@@ -331,7 +331,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly Selected_ValueProperty As DependencyProperty = DependencyProperty.Register("Selected_Value", GetType(Object), GetType(JaltaRioComboBox), New PropertyMetadata(Nothing, AddressOf Valor_Mudou))
     Public Property Selected_Value As Object
         Get
-            Return CType(GetValue(Selected_ValueProperty), Object)
+            Return GetValue(Selected_ValueProperty)
         End Get
         Set(value As Object)
             SetValue(Selected_ValueProperty, value)
@@ -601,7 +601,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly DataEscolhidoCodigoProperty As DependencyProperty = DependencyProperty.Register("DataEscolhidoCodigo", GetType(Object), GetType(JaltaRioComboBox), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Valor_Mudou))
     Public Property DataEscolhidoCodigo As Object
         Get
-            Return CType(GetValue(DataEscolhidoCodigoProperty), Object)
+            Return GetValue(DataEscolhidoCodigoProperty)
         End Get
         Set(value As Object)
             SetValue(DataEscolhidoCodigoProperty, value)
@@ -621,7 +621,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly CorTituloProperty As DependencyProperty = DependencyProperty.Register("CorTitulo", GetType(Object), GetType(JaltaRioComboBox))
     Public Property CorTitulo As Object
         Get
-            Return CType(GetValue(CorTituloProperty), Object)
+            Return GetValue(CorTituloProperty)
         End Get
         Set(value As Object)
             SetValue(CorTituloProperty, value)
@@ -631,7 +631,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly ItensSourceProperty As DependencyProperty = DependencyProperty.Register("ItensSource", GetType(Object), GetType(JaltaRioComboBox))
     Public Property ItensSource As Object
         Get
-            Return CType(GetValue(ItensSourceProperty), Object)
+            Return GetValue(ItensSourceProperty)
         End Get
         Set(value As Object)
             SetValue(ItensSourceProperty, value)
@@ -906,7 +906,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly Detalhes_Sub_TabelaProperty As DependencyProperty = DependencyProperty.Register("Detalhes_Sub_Tabela", GetType(Object), GetType(JaltaRioComboBox))
     Public Property Detalhes_Sub_Tabela As Object
         Get
-            Return CType(GetValue(Detalhes_Sub_TabelaProperty), Object)
+            Return GetValue(Detalhes_Sub_TabelaProperty)
         End Get
         Set(value As Object)
             SetValue(Detalhes_Sub_TabelaProperty, value)
@@ -976,7 +976,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly ItemsSourceBindingProperty As DependencyProperty = DependencyProperty.Register("ItemsSourceBinding", GetType(Object), GetType(JaltaRioComboBox))
     Public Property ItemsSourceBinding As Object
         Get
-            Return CType(GetValue(ItemsSourceBindingProperty), Object)
+            Return GetValue(ItemsSourceBindingProperty)
         End Get
         Set(value As Object)
             SetValue(ItemsSourceBindingProperty, value)
@@ -986,7 +986,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly SelectedItemBindingProperty As DependencyProperty = DependencyProperty.Register("SelectedItemBinding", GetType(Object), GetType(JaltaRioComboBox))
     Public Property SelectedItemBinding As Object
         Get
-            Return CType(GetValue(SelectedItemBindingProperty), Object)
+            Return GetValue(SelectedItemBindingProperty)
         End Get
         Set(value As Object)
             SetValue(SelectedItemBindingProperty, value)
@@ -996,7 +996,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly SelectedValueBindingProperty As DependencyProperty = DependencyProperty.Register("SelectedValueBinding", GetType(Object), GetType(JaltaRioComboBox))
     Public Property SelectedValueBinding As Object
         Get
-            Return CType(GetValue(SelectedValueBindingProperty), Object)
+            Return GetValue(SelectedValueBindingProperty)
         End Get
         Set(value As Object)
             SetValue(SelectedValueBindingProperty, value)
@@ -1006,7 +1006,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly SelectedValueOriginalBindingProperty As DependencyProperty = DependencyProperty.Register("SelectedValueOriginalBinding", GetType(Object), GetType(JaltaRioComboBox))
     Public Property SelectedValueOriginalBinding As Object
         Get
-            Return CType(GetValue(SelectedValueOriginalBindingProperty), Object)
+            Return GetValue(SelectedValueOriginalBindingProperty)
         End Get
         Set(value As Object)
             SetValue(SelectedValueOriginalBindingProperty, value)
@@ -1116,7 +1116,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly Texto_Auto_CompleteProperty As DependencyProperty = DependencyProperty.Register("Texto_Auto_Complete", GetType(Object), GetType(JaltaRioComboBox))
     Public Property Texto_Auto_Complete As Object
         Get
-            Return CType(GetValue(Texto_Auto_CompleteProperty), Object)
+            Return GetValue(Texto_Auto_CompleteProperty)
         End Get
         Set(value As Object)
             SetValue(Texto_Auto_CompleteProperty, value)
@@ -1306,7 +1306,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly Items_Collection_BindingProperty As DependencyProperty = DependencyProperty.Register("Items_Collection_Binding", GetType(Object), GetType(JaltaRioComboBox))
     Public Property Items_Collection_Binding As Object
         Get
-            Return CType(GetValue(Items_Collection_BindingProperty), Object)
+            Return GetValue(Items_Collection_BindingProperty)
         End Get
         Set(value As Object)
             SetValue(Items_Collection_BindingProperty, value)
@@ -1316,7 +1316,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly Selected_Value_BindingProperty As DependencyProperty = DependencyProperty.Register("Selected_Value_Binding", GetType(Object), GetType(JaltaRioComboBox))
     Public Property Selected_Value_Binding As Object
         Get
-            Return CType(GetValue(Selected_Value_BindingProperty), Object)
+            Return GetValue(Selected_Value_BindingProperty)
         End Get
         Set(value As Object)
             SetValue(Selected_Value_BindingProperty, value)
@@ -1356,7 +1356,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly SelectedValue_BindingProperty As DependencyProperty = DependencyProperty.Register("SelectedValue_Binding", GetType(Object), GetType(JaltaRioComboBox))
     Public Property SelectedValue_Binding As Object
         Get
-            Return CType(GetValue(SelectedValue_BindingProperty), Object)
+            Return GetValue(SelectedValue_BindingProperty)
         End Get
         Set(value As Object)
             SetValue(SelectedValue_BindingProperty, value)
@@ -1436,7 +1436,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly Valor_PesquisaProperty As DependencyProperty = DependencyProperty.Register("Valor_Pesquisa", GetType(Object), GetType(JaltaRioComboBox))
     Public Property Valor_Pesquisa As Object
         Get
-            Return CType(GetValue(Valor_PesquisaProperty), Object)
+            Return GetValue(Valor_PesquisaProperty)
         End Get
         Set(value As Object)
             SetValue(Valor_PesquisaProperty, value)
@@ -1496,7 +1496,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly PadrãoProperty As DependencyProperty = DependencyProperty.Register("Padrão", GetType(Object), GetType(JaltaRioComboBox))
     Public Property Padrão As Object
         Get
-            Return CType(GetValue(PadrãoProperty), Object)
+            Return GetValue(PadrãoProperty)
         End Get
         Set(value As Object)
             SetValue(PadrãoProperty, value)
@@ -1506,7 +1506,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly EditavelProperty As DependencyProperty = DependencyProperty.Register("Editavel", GetType(Object), GetType(JaltaRioComboBox))
     Public Property Editavel As Object
         Get
-            Return CType(GetValue(EditavelProperty), Object)
+            Return GetValue(EditavelProperty)
         End Get
         Set(value As Object)
             SetValue(EditavelProperty, value)
@@ -1516,7 +1516,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly Apenas_LeituraProperty As DependencyProperty = DependencyProperty.Register("Apenas_Leitura", GetType(Object), GetType(JaltaRioComboBox))
     Public Property Apenas_Leitura As Object
         Get
-            Return CType(GetValue(Apenas_LeituraProperty), Object)
+            Return GetValue(Apenas_LeituraProperty)
         End Get
         Set(value As Object)
             SetValue(Apenas_LeituraProperty, value)
@@ -1546,7 +1546,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly Foco_Controle_AnteriorProperty As DependencyProperty = DependencyProperty.Register("Foco_Controle_Anterior", GetType(Object), GetType(JaltaRioComboBox))
     Public Property Foco_Controle_Anterior As Object
         Get
-            Return CType(GetValue(Foco_Controle_AnteriorProperty), Object)
+            Return GetValue(Foco_Controle_AnteriorProperty)
         End Get
         Set(value As Object)
             SetValue(Foco_Controle_AnteriorProperty, value)
@@ -1666,7 +1666,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly DescriptionProperty As DependencyProperty = DependencyProperty.Register("Description", GetType(Object), GetType(JaltaRioComboBox))
     Public Property Description As Object
         Get
-            Return CType(GetValue(DescriptionProperty), Object)
+            Return GetValue(DescriptionProperty)
         End Get
         Set(value As Object)
             SetValue(DescriptionProperty, value)
@@ -1756,7 +1756,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly Tabela_OrigemProperty As DependencyProperty = DependencyProperty.Register("Tabela_Origem", GetType(Object), GetType(JaltaRioComboBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioComboBox).ItemsSource = CType(e.NewValue, IEnumerable)))
     Public Property Tabela_Origem As Object
         Get
-            Return CType(GetValue(Tabela_OrigemProperty), Object)
+            Return GetValue(Tabela_OrigemProperty)
         End Get
         Set(value As Object)
             SetValue(Tabela_OrigemProperty, value)
@@ -1766,7 +1766,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly Enumerador_OrigemProperty As DependencyProperty = DependencyProperty.Register("Enumerador_Origem", GetType(Object), GetType(JaltaRioComboBox))
     Public Property Enumerador_Origem As Object
         Get
-            Return CType(GetValue(Enumerador_OrigemProperty), Object)
+            Return GetValue(Enumerador_OrigemProperty)
         End Get
         Set(value As Object)
             SetValue(Enumerador_OrigemProperty, value)
@@ -1816,7 +1816,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly Style_DetalheProperty As DependencyProperty = DependencyProperty.Register("Style_Detalhe", GetType(Object), GetType(JaltaRioComboBox))
     Public Property Style_Detalhe As Object
         Get
-            Return CType(GetValue(Style_DetalheProperty), Object)
+            Return GetValue(Style_DetalheProperty)
         End Get
         Set(value As Object)
             SetValue(Style_DetalheProperty, value)
@@ -1836,7 +1836,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly Proxima_Tecla_EnterProperty As DependencyProperty = DependencyProperty.Register("Proxima_Tecla_Enter", GetType(Object), GetType(JaltaRioComboBox))
     Public Property Proxima_Tecla_Enter As Object
         Get
-            Return CType(GetValue(Proxima_Tecla_EnterProperty), Object)
+            Return GetValue(Proxima_Tecla_EnterProperty)
         End Get
         Set(value As Object)
             SetValue(Proxima_Tecla_EnterProperty, value)
@@ -1911,7 +1911,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly Binding_SelecionadoProperty As DependencyProperty = DependencyProperty.Register("Binding_Selecionado", GetType(Object), GetType(JaltaRioComboBox))
     Public Property Binding_Selecionado As Object
         Get
-            Return CType(GetValue(Binding_SelecionadoProperty), Object)
+            Return GetValue(Binding_SelecionadoProperty)
         End Get
         Set(value As Object)
             SetValue(Binding_SelecionadoProperty, value)
@@ -1921,7 +1921,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly ObrigatorioProperty As DependencyProperty = DependencyProperty.Register("Obrigatorio", GetType(Object), GetType(JaltaRioComboBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioComboBox).Campo_Obrigatorio = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
     Public Property Obrigatorio As Object
         Get
-            Return CType(GetValue(ObrigatorioProperty), Object)
+            Return GetValue(ObrigatorioProperty)
         End Get
         Set(value As Object)
             SetValue(ObrigatorioProperty, value)
@@ -1931,7 +1931,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly CabecalhoProperty As DependencyProperty = DependencyProperty.Register("Cabecalho", GetType(Object), GetType(JaltaRioComboBox))
     Public Property Cabecalho As Object
         Get
-            Return CType(GetValue(CabecalhoProperty), Object)
+            Return GetValue(CabecalhoProperty)
         End Get
         Set(value As Object)
             SetValue(CabecalhoProperty, value)
@@ -1991,7 +1991,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly ItemsSourceBindProperty As DependencyProperty = DependencyProperty.Register("ItemsSourceBind", GetType(Object), GetType(JaltaRioComboBox), New PropertyMetadata(Nothing, AddressOf Lista_Mudou))
     Public Property ItemsSourceBind As Object
         Get
-            Return CType(GetValue(ItemsSourceBindProperty), Object)
+            Return GetValue(ItemsSourceBindProperty)
         End Get
         Set(value As Object)
             SetValue(ItemsSourceBindProperty, value)
@@ -2001,7 +2001,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly SelectedValuePathBindProperty As DependencyProperty = DependencyProperty.Register("SelectedValuePathBind", GetType(Object), GetType(JaltaRioComboBox))
     Public Property SelectedValuePathBind As Object
         Get
-            Return CType(GetValue(SelectedValuePathBindProperty), Object)
+            Return GetValue(SelectedValuePathBindProperty)
         End Get
         Set(value As Object)
             SetValue(SelectedValuePathBindProperty, value)
@@ -2021,7 +2021,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly SelectedValueBindProperty As DependencyProperty = DependencyProperty.Register("SelectedValueBind", GetType(Object), GetType(JaltaRioComboBox))
     Public Property SelectedValueBind As Object
         Get
-            Return CType(GetValue(SelectedValueBindProperty), Object)
+            Return GetValue(SelectedValueBindProperty)
         End Get
         Set(value As Object)
             SetValue(SelectedValueBindProperty, value)
@@ -2061,7 +2061,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly SelectedItemBindProperty As DependencyProperty = DependencyProperty.Register("SelectedItemBind", GetType(Object), GetType(JaltaRioComboBox), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Item_Mudou))
     Public Property SelectedItemBind As Object
         Get
-            Return CType(GetValue(SelectedItemBindProperty), Object)
+            Return GetValue(SelectedItemBindProperty)
         End Get
         Set(value As Object)
             SetValue(SelectedItemBindProperty, value)
@@ -2091,7 +2091,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly IEnum_ItemsSourceProperty As DependencyProperty = DependencyProperty.Register("IEnum_ItemsSource", GetType(Object), GetType(JaltaRioComboBox), New PropertyMetadata(Nothing, AddressOf IEnum_ItemsSource_Mudou))
     Public Property IEnum_ItemsSource As Object
         Get
-            Return CType(GetValue(IEnum_ItemsSourceProperty), Object)
+            Return GetValue(IEnum_ItemsSourceProperty)
         End Get
         Set(value As Object)
             SetValue(IEnum_ItemsSourceProperty, value)
@@ -2351,7 +2351,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly DisplayTextProperty As DependencyProperty = DependencyProperty.Register("DisplayText", GetType(Object), GetType(JaltaRioComboBox))
     Public Property DisplayText As Object
         Get
-            Return CType(GetValue(DisplayTextProperty), Object)
+            Return GetValue(DisplayTextProperty)
         End Get
         Set(value As Object)
             SetValue(DisplayTextProperty, value)
@@ -2361,7 +2361,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly ItemTestProperty As DependencyProperty = DependencyProperty.Register("ItemTest", GetType(Object), GetType(JaltaRioComboBox))
     Public Property ItemTest As Object
         Get
-            Return CType(GetValue(ItemTestProperty), Object)
+            Return GetValue(ItemTestProperty)
         End Get
         Set(value As Object)
             SetValue(ItemTestProperty, value)
@@ -2371,7 +2371,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly SelectedValue_FieldProperty As DependencyProperty = DependencyProperty.Register("SelectedValue_Field", GetType(Object), GetType(JaltaRioComboBox), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Valor_Mudou))
     Public Property SelectedValue_Field As Object
         Get
-            Return CType(GetValue(SelectedValue_FieldProperty), Object)
+            Return GetValue(SelectedValue_FieldProperty)
         End Get
         Set(value As Object)
             SetValue(SelectedValue_FieldProperty, value)
@@ -2421,7 +2421,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly TabProperty As DependencyProperty = DependencyProperty.Register("Tab", GetType(Object), GetType(JaltaRioComboBox))
     Public Property Tab As Object
         Get
-            Return CType(GetValue(TabProperty), Object)
+            Return GetValue(TabProperty)
         End Get
         Set(value As Object)
             SetValue(TabProperty, value)
@@ -2551,7 +2551,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly Height_ModeProperty As DependencyProperty = DependencyProperty.Register("Height_Mode", GetType(Object), GetType(JaltaRioComboBox))
     Public Property Height_Mode As Object
         Get
-            Return CType(GetValue(Height_ModeProperty), Object)
+            Return GetValue(Height_ModeProperty)
         End Get
         Set(value As Object)
             SetValue(Height_ModeProperty, value)
@@ -2561,7 +2561,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly Text_ComboBox_TypeProperty As DependencyProperty = DependencyProperty.Register("Text_ComboBox_Type", GetType(Object), GetType(JaltaRioComboBox))
     Public Property Text_ComboBox_Type As Object
         Get
-            Return CType(GetValue(Text_ComboBox_TypeProperty), Object)
+            Return GetValue(Text_ComboBox_TypeProperty)
         End Get
         Set(value As Object)
             SetValue(Text_ComboBox_TypeProperty, value)
@@ -2571,7 +2571,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly SelectedValue_ComboBox_TypeProperty As DependencyProperty = DependencyProperty.Register("SelectedValue_ComboBox_Type", GetType(Object), GetType(JaltaRioComboBox))
     Public Property SelectedValue_ComboBox_Type As Object
         Get
-            Return CType(GetValue(SelectedValue_ComboBox_TypeProperty), Object)
+            Return GetValue(SelectedValue_ComboBox_TypeProperty)
         End Get
         Set(value As Object)
             SetValue(SelectedValue_ComboBox_TypeProperty, value)
@@ -2611,7 +2611,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly JaltaRioParametersProperty As DependencyProperty = DependencyProperty.Register("JaltaRioParameters", GetType(Object), GetType(JaltaRioComboBox))
     Public Property JaltaRioParameters As Object
         Get
-            Return CType(GetValue(JaltaRioParametersProperty), Object)
+            Return GetValue(JaltaRioParametersProperty)
         End Get
         Set(value As Object)
             SetValue(JaltaRioParametersProperty, value)
@@ -2621,7 +2621,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly JaltaRioDropDownButton_DropDownContentProperty As DependencyProperty = DependencyProperty.Register("JaltaRioDropDownButton_DropDownContent", GetType(Object), GetType(JaltaRioComboBox))
     Public Property JaltaRioDropDownButton_DropDownContent As Object
         Get
-            Return CType(GetValue(JaltaRioDropDownButton_DropDownContentProperty), Object)
+            Return GetValue(JaltaRioDropDownButton_DropDownContentProperty)
         End Get
         Set(value As Object)
             SetValue(JaltaRioDropDownButton_DropDownContentProperty, value)
@@ -2631,7 +2631,7 @@ Public Class JaltaRioComboBox
     Public Shared ReadOnly Linha_Tempo_Itens_TelaProperty As DependencyProperty = DependencyProperty.Register("Linha_Tempo_Itens_Tela", GetType(Object), GetType(JaltaRioComboBox))
     Public Property Linha_Tempo_Itens_Tela As Object
         Get
-            Return CType(GetValue(Linha_Tempo_Itens_TelaProperty), Object)
+            Return GetValue(Linha_Tempo_Itens_TelaProperty)
         End Get
         Set(value As Object)
             SetValue(Linha_Tempo_Itens_TelaProperty, value)

@@ -37,7 +37,7 @@ Public Class JaltaRioComboBoxItem
     Public Shared ReadOnly Valor_ComboEnumProperty As DependencyProperty = DependencyProperty.Register("Valor_ComboEnum", GetType(Object), GetType(JaltaRioComboBoxItem))
     Public Property Valor_ComboEnum As Object
         Get
-            Return CType(GetValue(Valor_ComboEnumProperty), Object)
+            Return GetValue(Valor_ComboEnumProperty)
         End Get
         Set(value As Object)
             SetValue(Valor_ComboEnumProperty, value)
@@ -57,7 +57,7 @@ Public Class JaltaRioComboBoxItem
     Public Shared ReadOnly SelecionadoProperty As DependencyProperty = DependencyProperty.Register("Selecionado", GetType(Object), GetType(JaltaRioComboBoxItem), New PropertyMetadata(Nothing, Sub(d, e) CType(d, ComboBoxItem).IsSelected = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
     Public Property Selecionado As Object
         Get
-            Return CType(GetValue(SelecionadoProperty), Object)
+            Return GetValue(SelecionadoProperty)
         End Get
         Set(value As Object)
             SetValue(SelecionadoProperty, value)

@@ -17,7 +17,7 @@ Public Class JaltaRioControleTela_Grupo
     Public Shared ReadOnly Tipos_TooltipProperty As DependencyProperty = DependencyProperty.Register("Tipos_Tooltip", GetType(Object), GetType(JaltaRioControleTela_Grupo))
     Public Property Tipos_Tooltip As Object
         Get
-            Return CType(GetValue(Tipos_TooltipProperty), Object)
+            Return GetValue(Tipos_TooltipProperty)
         End Get
         Set(value As Object)
             SetValue(Tipos_TooltipProperty, value)

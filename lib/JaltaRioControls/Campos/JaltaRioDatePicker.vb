@@ -184,7 +184,7 @@ Public Class JaltaRioDatePicker
     Public Shared ReadOnly Data_Init_DateProperty As DependencyProperty = DependencyProperty.Register("Data_Init_Date", GetType(Object), GetType(JaltaRioDatePicker), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Data_Mudou))
     Public Property Data_Init_Date As Object
         Get
-            Return CType(GetValue(Data_Init_DateProperty), Object)
+            Return GetValue(Data_Init_DateProperty)
         End Get
         Set(value As Object)
             SetValue(Data_Init_DateProperty, value)
@@ -194,7 +194,7 @@ Public Class JaltaRioDatePicker
     Public Shared ReadOnly Data_Final_DateProperty As DependencyProperty = DependencyProperty.Register("Data_Final_Date", GetType(Object), GetType(JaltaRioDatePicker), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Data_Mudou))
     Public Property Data_Final_Date As Object
         Get
-            Return CType(GetValue(Data_Final_DateProperty), Object)
+            Return GetValue(Data_Final_DateProperty)
         End Get
         Set(value As Object)
             SetValue(Data_Final_DateProperty, value)
@@ -224,7 +224,7 @@ Public Class JaltaRioDatePicker
     Public Shared ReadOnly DataSelecionadaPropertyProperty As DependencyProperty = DependencyProperty.Register("DataSelecionadaProperty", GetType(Object), GetType(JaltaRioDatePicker))
     Public Property DataSelecionadaProperty As Object
         Get
-            Return CType(GetValue(DataSelecionadaPropertyProperty), Object)
+            Return GetValue(DataSelecionadaPropertyProperty)
         End Get
         Set(value As Object)
             SetValue(DataSelecionadaPropertyProperty, value)
@@ -294,7 +294,7 @@ Public Class JaltaRioDatePicker
     Public Shared ReadOnly Minimum_DateProperty As DependencyProperty = DependencyProperty.Register("Minimum_Date", GetType(Object), GetType(JaltaRioDatePicker))
     Public Property Minimum_Date As Object
         Get
-            Return CType(GetValue(Minimum_DateProperty), Object)
+            Return GetValue(Minimum_DateProperty)
         End Get
         Set(value As Object)
             SetValue(Minimum_DateProperty, value)
@@ -304,7 +304,7 @@ Public Class JaltaRioDatePicker
     Public Shared ReadOnly Maximum_DateProperty As DependencyProperty = DependencyProperty.Register("Maximum_Date", GetType(Object), GetType(JaltaRioDatePicker))
     Public Property Maximum_Date As Object
         Get
-            Return CType(GetValue(Maximum_DateProperty), Object)
+            Return GetValue(Maximum_DateProperty)
         End Get
         Set(value As Object)
             SetValue(Maximum_DateProperty, value)
@@ -374,7 +374,7 @@ Public Class JaltaRioDatePicker
     Public Shared ReadOnly DateBindingProperty As DependencyProperty = DependencyProperty.Register("DateBinding", GetType(Object), GetType(JaltaRioDatePicker), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Data_Mudou))
     Public Property DateBinding As Object
         Get
-            Return CType(GetValue(DateBindingProperty), Object)
+            Return GetValue(DateBindingProperty)
         End Get
         Set(value As Object)
             SetValue(DateBindingProperty, value)
@@ -574,7 +574,7 @@ Public Class JaltaRioDatePicker
     Public Shared ReadOnly BordasAredondadasProperty As DependencyProperty = DependencyProperty.Register("BordasAredondadas", GetType(Object), GetType(JaltaRioDatePicker))
     Public Property BordasAredondadas As Object
         Get
-            Return CType(GetValue(BordasAredondadasProperty), Object)
+            Return GetValue(BordasAredondadasProperty)
         End Get
         Set(value As Object)
             SetValue(BordasAredondadasProperty, value)
@@ -594,7 +594,7 @@ Public Class JaltaRioDatePicker
     Public Shared ReadOnly JaltaRioDropDownButton_IsOpenProperty As DependencyProperty = DependencyProperty.Register("JaltaRioDropDownButton_IsOpen", GetType(Object), GetType(JaltaRioDatePicker))
     Public Property JaltaRioDropDownButton_IsOpen As Object
         Get
-            Return CType(GetValue(JaltaRioDropDownButton_IsOpenProperty), Object)
+            Return GetValue(JaltaRioDropDownButton_IsOpenProperty)
         End Get
         Set(value As Object)
             SetValue(JaltaRioDropDownButton_IsOpenProperty, value)
@@ -604,7 +604,7 @@ Public Class JaltaRioDatePicker
     Public Shared ReadOnly JaltaRio_Limite_DataProperty As DependencyProperty = DependencyProperty.Register("JaltaRio_Limite_Data", GetType(Object), GetType(JaltaRioDatePicker))
     Public Property JaltaRio_Limite_Data As Object
         Get
-            Return CType(GetValue(JaltaRio_Limite_DataProperty), Object)
+            Return GetValue(JaltaRio_Limite_DataProperty)
         End Get
         Set(value As Object)
             SetValue(JaltaRio_Limite_DataProperty, value)
@@ -634,7 +634,7 @@ Public Class JaltaRioDatePicker
     Public Shared ReadOnly Nome_do_SplashProperty As DependencyProperty = DependencyProperty.Register("Nome_do_Splash", GetType(Object), GetType(JaltaRioDatePicker))
     Public Property Nome_do_Splash As Object
         Get
-            Return CType(GetValue(Nome_do_SplashProperty), Object)
+            Return GetValue(Nome_do_SplashProperty)
         End Get
         Set(value As Object)
             SetValue(Nome_do_SplashProperty, value)
@@ -654,7 +654,7 @@ Public Class JaltaRioDatePicker
     Public Shared ReadOnly TextoNuloValorMaximoProperty As DependencyProperty = DependencyProperty.Register("TextoNuloValorMaximo", GetType(Object), GetType(JaltaRioDatePicker))
     Public Property TextoNuloValorMaximo As Object
         Get
-            Return CType(GetValue(TextoNuloValorMaximoProperty), Object)
+            Return GetValue(TextoNuloValorMaximoProperty)
         End Get
         Set(value As Object)
             SetValue(TextoNuloValorMaximoProperty, value)
@@ -664,7 +664,7 @@ Public Class JaltaRioDatePicker
     Public Shared ReadOnly TextoNuloValorMinimoProperty As DependencyProperty = DependencyProperty.Register("TextoNuloValorMinimo", GetType(Object), GetType(JaltaRioDatePicker))
     Public Property TextoNuloValorMinimo As Object
         Get
-            Return CType(GetValue(TextoNuloValorMinimoProperty), Object)
+            Return GetValue(TextoNuloValorMinimoProperty)
         End Get
         Set(value As Object)
             SetValue(TextoNuloValorMinimoProperty, value)
@@ -674,7 +674,7 @@ Public Class JaltaRioDatePicker
     Public Shared ReadOnly ValorMinimoProperty As DependencyProperty = DependencyProperty.Register("ValorMinimo", GetType(Object), GetType(JaltaRioDatePicker))
     Public Property ValorMinimo As Object
         Get
-            Return CType(GetValue(ValorMinimoProperty), Object)
+            Return GetValue(ValorMinimoProperty)
         End Get
         Set(value As Object)
             SetValue(ValorMinimoProperty, value)
@@ -684,7 +684,7 @@ Public Class JaltaRioDatePicker
     Public Shared ReadOnly ControleVisivelProperty As DependencyProperty = DependencyProperty.Register("ControleVisivel", GetType(Object), GetType(JaltaRioDatePicker))
     Public Property ControleVisivel As Object
         Get
-            Return CType(GetValue(ControleVisivelProperty), Object)
+            Return GetValue(ControleVisivelProperty)
         End Get
         Set(value As Object)
             SetValue(ControleVisivelProperty, value)
@@ -694,7 +694,7 @@ Public Class JaltaRioDatePicker
     Public Shared ReadOnly DateTimeProperty As DependencyProperty = DependencyProperty.Register("DateTime", GetType(Object), GetType(JaltaRioDatePicker), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, AddressOf Data_Mudou))
     Public Property DateTime As Object
         Get
-            Return CType(GetValue(DateTimeProperty), Object)
+            Return GetValue(DateTimeProperty)
         End Get
         Set(value As Object)
             SetValue(DateTimeProperty, value)
@@ -804,7 +804,7 @@ Public Class JaltaRioDatePicker
     Public Shared ReadOnly TextoCompProperty As DependencyProperty = DependencyProperty.Register("TextoComp", GetType(Object), GetType(JaltaRioDatePicker))
     Public Property TextoComp As Object
         Get
-            Return CType(GetValue(TextoCompProperty), Object)
+            Return GetValue(TextoCompProperty)
         End Get
         Set(value As Object)
             SetValue(TextoCompProperty, value)
@@ -934,7 +934,7 @@ Public Class JaltaRioDatePicker
     Public Shared ReadOnly JaltaRio_Lista_Campos_Pesquisa_NormalProperty As DependencyProperty = DependencyProperty.Register("JaltaRio_Lista_Campos_Pesquisa_Normal", GetType(Object), GetType(JaltaRioDatePicker))
     Public Property JaltaRio_Lista_Campos_Pesquisa_Normal As Object
         Get
-            Return CType(GetValue(JaltaRio_Lista_Campos_Pesquisa_NormalProperty), Object)
+            Return GetValue(JaltaRio_Lista_Campos_Pesquisa_NormalProperty)
         End Get
         Set(value As Object)
             SetValue(JaltaRio_Lista_Campos_Pesquisa_NormalProperty, value)

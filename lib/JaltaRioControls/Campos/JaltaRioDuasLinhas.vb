@@ -27,7 +27,7 @@ Public Class JaltaRioDuasLinhas
     Public Shared ReadOnly Linha1Property As DependencyProperty = DependencyProperty.Register("Linha1", GetType(Object), GetType(JaltaRioDuasLinhas), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioDuasLinhas).Mostrar(0, e.NewValue)))
     Public Property Linha1 As Object
         Get
-            Return CType(GetValue(Linha1Property), Object)
+            Return GetValue(Linha1Property)
         End Get
         Set(value As Object)
             SetValue(Linha1Property, value)
@@ -37,7 +37,7 @@ Public Class JaltaRioDuasLinhas
     Public Shared ReadOnly Linha2Property As DependencyProperty = DependencyProperty.Register("Linha2", GetType(Object), GetType(JaltaRioDuasLinhas), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioDuasLinhas).Mostrar(1, e.NewValue)))
     Public Property Linha2 As Object
         Get
-            Return CType(GetValue(Linha2Property), Object)
+            Return GetValue(Linha2Property)
         End Get
         Set(value As Object)
             SetValue(Linha2Property, value)
@@ -47,7 +47,7 @@ Public Class JaltaRioDuasLinhas
     Public Shared ReadOnly InativoProperty As DependencyProperty = DependencyProperty.Register("Inativo", GetType(Object), GetType(JaltaRioDuasLinhas), New PropertyMetadata(Nothing, Sub(d, e) CType(d, StackPanel).Opacity = If(Regras_Validacao.Eh_Verdadeiro(e.NewValue), 0.5, 1.0)))
     Public Property Inativo As Object
         Get
-            Return CType(GetValue(InativoProperty), Object)
+            Return GetValue(InativoProperty)
         End Get
         Set(value As Object)
             SetValue(InativoProperty, value)
@@ -57,7 +57,7 @@ Public Class JaltaRioDuasLinhas
     Public Shared ReadOnly FixoProperty As DependencyProperty = DependencyProperty.Register("Fixo", GetType(Object), GetType(JaltaRioDuasLinhas), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioDuasLinhas).Negrito(Regras_Validacao.Eh_Verdadeiro(e.NewValue))))
     Public Property Fixo As Object
         Get
-            Return CType(GetValue(FixoProperty), Object)
+            Return GetValue(FixoProperty)
         End Get
         Set(value As Object)
             SetValue(FixoProperty, value)

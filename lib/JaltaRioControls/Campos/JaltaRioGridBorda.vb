@@ -17,7 +17,7 @@ Public Class JaltaRioGridBorda
     Public Shared ReadOnly Espessura_BordaProperty As DependencyProperty = DependencyProperty.Register("Espessura_Borda", GetType(Object), GetType(JaltaRioGridBorda), New PropertyMetadata(Nothing, Sub(d, e) If IsNumeric(e.NewValue) Then CType(d, Border).BorderThickness = New Thickness(CDbl(e.NewValue))))
     Public Property Espessura_Borda As Object
         Get
-            Return CType(GetValue(Espessura_BordaProperty), Object)
+            Return GetValue(Espessura_BordaProperty)
         End Get
         Set(value As Object)
             SetValue(Espessura_BordaProperty, value)

@@ -7,7 +7,7 @@ Public Class JaltaRioGrid_Cabecalho
     Public Shared ReadOnly Tela_EnumProperty As DependencyProperty = DependencyProperty.Register("Tela_Enum", GetType(Object), GetType(JaltaRioGrid_Cabecalho))
     Public Property Tela_Enum As Object
         Get
-            Return CType(GetValue(Tela_EnumProperty), Object)
+            Return GetValue(Tela_EnumProperty)
         End Get
         Set(value As Object)
             SetValue(Tela_EnumProperty, value)

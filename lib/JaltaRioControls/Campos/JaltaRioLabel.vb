@@ -78,7 +78,7 @@ Public Class JaltaRioLabel
     Public Shared ReadOnly Pinar_CondicionalProperty As DependencyProperty = DependencyProperty.Register("Pinar_Condicional", GetType(Object), GetType(JaltaRioLabel))
     Public Property Pinar_Condicional As Object
         Get
-            Return CType(GetValue(Pinar_CondicionalProperty), Object)
+            Return GetValue(Pinar_CondicionalProperty)
         End Get
         Set(value As Object)
             SetValue(Pinar_CondicionalProperty, value)
@@ -98,7 +98,7 @@ Public Class JaltaRioLabel
     Public Shared ReadOnly NegritoProperty As DependencyProperty = DependencyProperty.Register("Negrito", GetType(Object), GetType(JaltaRioLabel), New PropertyMetadata(Nothing, Sub(d, e) CType(d, Label).FontWeight = If(Regras_Validacao.Eh_Verdadeiro(e.NewValue), FontWeights.Bold, FontWeights.Normal)))
     Public Property Negrito As Object
         Get
-            Return CType(GetValue(NegritoProperty), Object)
+            Return GetValue(NegritoProperty)
         End Get
         Set(value As Object)
             SetValue(NegritoProperty, value)

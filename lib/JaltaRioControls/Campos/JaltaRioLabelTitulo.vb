@@ -17,7 +17,7 @@ Public Class JaltaRioLabelTitulo
     Public Shared ReadOnly Fonte_TamanhoProperty As DependencyProperty = DependencyProperty.Register("Fonte_Tamanho", GetType(Object), GetType(JaltaRioLabelTitulo), New PropertyMetadata(Nothing, Sub(d, e) If IsNumeric(e.NewValue) Then CType(d, Label).FontSize = CDbl(e.NewValue)))
     Public Property Fonte_Tamanho As Object
         Get
-            Return CType(GetValue(Fonte_TamanhoProperty), Object)
+            Return GetValue(Fonte_TamanhoProperty)
         End Get
         Set(value As Object)
             SetValue(Fonte_TamanhoProperty, value)

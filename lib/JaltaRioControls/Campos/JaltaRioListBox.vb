@@ -120,7 +120,7 @@ Public Class JaltaRioListBox
     Public Shared ReadOnly Format_Item_ConcatenadoProperty As DependencyProperty = DependencyProperty.Register("Format_Item_Concatenado", GetType(Object), GetType(JaltaRioListBox))
     Public Property Format_Item_Concatenado As Object
         Get
-            Return CType(GetValue(Format_Item_ConcatenadoProperty), Object)
+            Return GetValue(Format_Item_ConcatenadoProperty)
         End Get
         Set(value As Object)
             SetValue(Format_Item_ConcatenadoProperty, value)
@@ -160,7 +160,7 @@ Public Class JaltaRioListBox
     Public Shared ReadOnly ItensSourceProperty As DependencyProperty = DependencyProperty.Register("ItensSource", GetType(Object), GetType(JaltaRioListBox), New PropertyMetadata(Nothing, Sub(d, e) DirectCast(d, JaltaRioListBox).ItemsSource = TryCast(e.NewValue, System.Collections.IEnumerable)))
     Public Property ItensSource As Object
         Get
-            Return CType(GetValue(ItensSourceProperty), Object)
+            Return GetValue(ItensSourceProperty)
         End Get
         Set(value As Object)
             SetValue(ItensSourceProperty, value)
@@ -200,7 +200,7 @@ Public Class JaltaRioListBox
     Public Shared ReadOnly Classe_DadosProperty As DependencyProperty = DependencyProperty.Register("Classe_Dados", GetType(Object), GetType(JaltaRioListBox))
     Public Property Classe_Dados As Object
         Get
-            Return CType(GetValue(Classe_DadosProperty), Object)
+            Return GetValue(Classe_DadosProperty)
         End Get
         Set(value As Object)
             SetValue(Classe_DadosProperty, value)
@@ -210,7 +210,7 @@ Public Class JaltaRioListBox
     Public Shared ReadOnly DisplayMemberBindingProperty As DependencyProperty = DependencyProperty.Register("DisplayMemberBinding", GetType(Object), GetType(JaltaRioListBox))
     Public Property DisplayMemberBinding As Object
         Get
-            Return CType(GetValue(DisplayMemberBindingProperty), Object)
+            Return GetValue(DisplayMemberBindingProperty)
         End Get
         Set(value As Object)
             SetValue(DisplayMemberBindingProperty, value)
@@ -230,7 +230,7 @@ Public Class JaltaRioListBox
     Public Shared ReadOnly Rodape_Listbox_TextProperty As DependencyProperty = DependencyProperty.Register("Rodape_Listbox_Text", GetType(Object), GetType(JaltaRioListBox))
     Public Property Rodape_Listbox_Text As Object
         Get
-            Return CType(GetValue(Rodape_Listbox_TextProperty), Object)
+            Return GetValue(Rodape_Listbox_TextProperty)
         End Get
         Set(value As Object)
             SetValue(Rodape_Listbox_TextProperty, value)
@@ -260,7 +260,7 @@ Public Class JaltaRioListBox
     Public Shared ReadOnly TabNavigationProperty As DependencyProperty = DependencyProperty.Register("TabNavigation", GetType(Object), GetType(JaltaRioListBox))
     Public Property TabNavigation As Object
         Get
-            Return CType(GetValue(TabNavigationProperty), Object)
+            Return GetValue(TabNavigationProperty)
         End Get
         Set(value As Object)
             SetValue(TabNavigationProperty, value)

@@ -7,7 +7,7 @@ Public Class JaltaRioMenuItem
     Public Shared ReadOnly Style_ImagemProperty As DependencyProperty = DependencyProperty.Register("Style_Imagem", GetType(Object), GetType(JaltaRioMenuItem))
     Public Property Style_Imagem As Object
         Get
-            Return CType(GetValue(Style_ImagemProperty), Object)
+            Return GetValue(Style_ImagemProperty)
         End Get
         Set(value As Object)
             SetValue(Style_ImagemProperty, value)
@@ -27,7 +27,7 @@ Public Class JaltaRioMenuItem
     Public Shared ReadOnly DoubleTapAnimationProperty As DependencyProperty = DependencyProperty.Register("DoubleTapAnimation", GetType(Object), GetType(JaltaRioMenuItem))
     Public Property DoubleTapAnimation As Object
         Get
-            Return CType(GetValue(DoubleTapAnimationProperty), Object)
+            Return GetValue(DoubleTapAnimationProperty)
         End Get
         Set(value As Object)
             SetValue(DoubleTapAnimationProperty, value)
@@ -67,7 +67,7 @@ Public Class JaltaRioMenuItem
     Public Shared ReadOnly ChecavelProperty As DependencyProperty = DependencyProperty.Register("Checavel", GetType(Object), GetType(JaltaRioMenuItem), New PropertyMetadata(Nothing, Sub(d, e) CType(d, MenuItem).IsCheckable = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
     Public Property Checavel As Object
         Get
-            Return CType(GetValue(ChecavelProperty), Object)
+            Return GetValue(ChecavelProperty)
         End Get
         Set(value As Object)
             SetValue(ChecavelProperty, value)
@@ -157,7 +157,7 @@ Public Class JaltaRioMenuItem
     Public Shared ReadOnly GlyphProperty As DependencyProperty = DependencyProperty.Register("Glyph", GetType(Object), GetType(JaltaRioMenuItem))
     Public Property Glyph As Object
         Get
-            Return CType(GetValue(GlyphProperty), Object)
+            Return GetValue(GlyphProperty)
         End Get
         Set(value As Object)
             SetValue(GlyphProperty, value)
@@ -167,7 +167,7 @@ Public Class JaltaRioMenuItem
     Public Shared ReadOnly MenuItemsProperty As DependencyProperty = DependencyProperty.Register("MenuItems", GetType(Object), GetType(JaltaRioMenuItem))
     Public Property MenuItems As Object
         Get
-            Return CType(GetValue(MenuItemsProperty), Object)
+            Return GetValue(MenuItemsProperty)
         End Get
         Set(value As Object)
             SetValue(MenuItemsProperty, value)

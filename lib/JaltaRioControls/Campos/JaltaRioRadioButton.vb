@@ -127,7 +127,7 @@ Public Class JaltaRioRadioButton
     Public Shared ReadOnly DataObjectProperty As DependencyProperty = DependencyProperty.Register("DataObject", GetType(Object), GetType(JaltaRioRadioButton))
     Public Property DataObject As Object
         Get
-            Return CType(GetValue(DataObjectProperty), Object)
+            Return GetValue(DataObjectProperty)
         End Get
         Set(value As Object)
             SetValue(DataObjectProperty, value)
@@ -153,7 +153,7 @@ Public Class JaltaRioRadioButton
     Public Shared ReadOnly LabelTextProperty As DependencyProperty = DependencyProperty.Register("LabelText", GetType(Object), GetType(JaltaRioRadioButton))
     Public Property LabelText As Object
         Get
-            Return CType(GetValue(LabelTextProperty), Object)
+            Return GetValue(LabelTextProperty)
         End Get
         Set(value As Object)
             SetValue(LabelTextProperty, value)

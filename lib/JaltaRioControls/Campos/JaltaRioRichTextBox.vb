@@ -194,7 +194,7 @@ Public Class JaltaRioRichTextBox
     Public Shared ReadOnly Template_FrontProperty As DependencyProperty = DependencyProperty.Register("Template_Front", GetType(Object), GetType(JaltaRioRichTextBox))
     Public Property Template_Front As Object
         Get
-            Return CType(GetValue(Template_FrontProperty), Object)
+            Return GetValue(Template_FrontProperty)
         End Get
         Set(value As Object)
             SetValue(Template_FrontProperty, value)

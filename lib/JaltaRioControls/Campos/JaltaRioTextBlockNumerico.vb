@@ -94,7 +94,7 @@ Public Class JaltaRioTextBlockNumerico
     Public Shared ReadOnly ValorNumericoProperty As DependencyProperty = DependencyProperty.Register("ValorNumerico", GetType(Object), GetType(JaltaRioTextBlockNumerico))
     Public Property ValorNumerico As Object
         Get
-            Return CType(GetValue(ValorNumericoProperty), Object)
+            Return GetValue(ValorNumericoProperty)
         End Get
         Set(value As Object)
             SetValue(ValorNumericoProperty, value)
@@ -224,7 +224,7 @@ Public Class JaltaRioTextBlockNumerico
     Public Shared ReadOnly Font_TextoProperty As DependencyProperty = DependencyProperty.Register("Font_Texto", GetType(Object), GetType(JaltaRioTextBlockNumerico))
     Public Property Font_Texto As Object
         Get
-            Return CType(GetValue(Font_TextoProperty), Object)
+            Return GetValue(Font_TextoProperty)
         End Get
         Set(value As Object)
             SetValue(Font_TextoProperty, value)
@@ -234,7 +234,7 @@ Public Class JaltaRioTextBlockNumerico
     Public Shared ReadOnly ValueProperty As DependencyProperty = DependencyProperty.Register("Value", GetType(Object), GetType(JaltaRioTextBlockNumerico))
     Public Property Value As Object
         Get
-            Return CType(GetValue(ValueProperty), Object)
+            Return GetValue(ValueProperty)
         End Get
         Set(value As Object)
             SetValue(ValueProperty, value)
@@ -244,7 +244,7 @@ Public Class JaltaRioTextBlockNumerico
     Public Shared ReadOnly Font_CabecalhoProperty As DependencyProperty = DependencyProperty.Register("Font_Cabecalho", GetType(Object), GetType(JaltaRioTextBlockNumerico))
     Public Property Font_Cabecalho As Object
         Get
-            Return CType(GetValue(Font_CabecalhoProperty), Object)
+            Return GetValue(Font_CabecalhoProperty)
         End Get
         Set(value As Object)
             SetValue(Font_CabecalhoProperty, value)
@@ -274,7 +274,7 @@ Public Class JaltaRioTextBlockNumerico
     Public Shared ReadOnly BorderBrushProperty As DependencyProperty = DependencyProperty.Register("BorderBrush", GetType(Object), GetType(JaltaRioTextBlockNumerico))
     Public Property BorderBrush As Object
         Get
-            Return CType(GetValue(BorderBrushProperty), Object)
+            Return GetValue(BorderBrushProperty)
         End Get
         Set(value As Object)
             SetValue(BorderBrushProperty, value)

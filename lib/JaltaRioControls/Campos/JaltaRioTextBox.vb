@@ -534,7 +534,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly EnabledProperty As DependencyProperty = DependencyProperty.Register("Enabled", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, TextBox).IsEnabled = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
     Public Property Enabled As Object
         Get
-            Return CType(GetValue(EnabledProperty), Object)
+            Return GetValue(EnabledProperty)
         End Get
         Set(value As Object)
             SetValue(EnabledProperty, value)
@@ -544,7 +544,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Mensagem_Erro_FontSizeProperty As DependencyProperty = DependencyProperty.Register("Mensagem_Erro_FontSize", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Mensagem_Erro_FontSize As Object
         Get
-            Return CType(GetValue(Mensagem_Erro_FontSizeProperty), Object)
+            Return GetValue(Mensagem_Erro_FontSizeProperty)
         End Get
         Set(value As Object)
             SetValue(Mensagem_Erro_FontSizeProperty, value)
@@ -574,7 +574,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly TextBox_MaxLengthProperty As DependencyProperty = DependencyProperty.Register("TextBox_MaxLength", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) If IsNumeric(e.NewValue) Then CType(d, TextBox).MaxLength = CInt(e.NewValue)))
     Public Property TextBox_MaxLength As Object
         Get
-            Return CType(GetValue(TextBox_MaxLengthProperty), Object)
+            Return GetValue(TextBox_MaxLengthProperty)
         End Get
         Set(value As Object)
             SetValue(TextBox_MaxLengthProperty, value)
@@ -624,7 +624,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Codigo_Visual_TextoProperty As DependencyProperty = DependencyProperty.Register("Codigo_Visual_Texto", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Codigo_Visual_Texto As Object
         Get
-            Return CType(GetValue(Codigo_Visual_TextoProperty), Object)
+            Return GetValue(Codigo_Visual_TextoProperty)
         End Get
         Set(value As Object)
             SetValue(Codigo_Visual_TextoProperty, value)
@@ -684,7 +684,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly S9_VisibleProperty As DependencyProperty = DependencyProperty.Register("S9_Visible", GetType(Object), GetType(JaltaRioTextBox))
     Public Property S9_Visible As Object
         Get
-            Return CType(GetValue(S9_VisibleProperty), Object)
+            Return GetValue(S9_VisibleProperty)
         End Get
         Set(value As Object)
             SetValue(S9_VisibleProperty, value)
@@ -804,7 +804,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Tipo_BaseProperty As DependencyProperty = DependencyProperty.Register("Tipo_Base", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Tipo_Base As Object
         Get
-            Return CType(GetValue(Tipo_BaseProperty), Object)
+            Return GetValue(Tipo_BaseProperty)
         End Get
         Set(value As Object)
             SetValue(Tipo_BaseProperty, value)
@@ -834,7 +834,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Tamanho_MaximoProperty As DependencyProperty = DependencyProperty.Register("Tamanho_Maximo", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) If IsNumeric(e.NewValue) Then CType(d, TextBox).MaxLength = CInt(e.NewValue)))
     Public Property Tamanho_Maximo As Object
         Get
-            Return CType(GetValue(Tamanho_MaximoProperty), Object)
+            Return GetValue(Tamanho_MaximoProperty)
         End Get
         Set(value As Object)
             SetValue(Tamanho_MaximoProperty, value)
@@ -984,7 +984,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Valor_SalvarProperty As DependencyProperty = DependencyProperty.Register("Valor_Salvar", GetType(Object), GetType(JaltaRioTextBox), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault))
     Public Property Valor_Salvar As Object
         Get
-            Return CType(GetValue(Valor_SalvarProperty), Object)
+            Return GetValue(Valor_SalvarProperty)
         End Get
         Set(value As Object)
             SetValue(Valor_SalvarProperty, value)
@@ -1084,7 +1084,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Max_LengthProperty As DependencyProperty = DependencyProperty.Register("Max_Length", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) If IsNumeric(e.NewValue) Then CType(d, TextBox).MaxLength = CInt(e.NewValue)))
     Public Property Max_Length As Object
         Get
-            Return CType(GetValue(Max_LengthProperty), Object)
+            Return GetValue(Max_LengthProperty)
         End Get
         Set(value As Object)
             SetValue(Max_LengthProperty, value)
@@ -1094,7 +1094,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Text_MaxLengthProperty As DependencyProperty = DependencyProperty.Register("Text_MaxLength", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Text_MaxLength As Object
         Get
-            Return CType(GetValue(Text_MaxLengthProperty), Object)
+            Return GetValue(Text_MaxLengthProperty)
         End Get
         Set(value As Object)
             SetValue(Text_MaxLengthProperty, value)
@@ -1104,7 +1104,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly StyleTextBlockProperty As DependencyProperty = DependencyProperty.Register("StyleTextBlock", GetType(Object), GetType(JaltaRioTextBox))
     Public Property StyleTextBlock As Object
         Get
-            Return CType(GetValue(StyleTextBlockProperty), Object)
+            Return GetValue(StyleTextBlockProperty)
         End Get
         Set(value As Object)
             SetValue(StyleTextBlockProperty, value)
@@ -1114,7 +1114,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly StyleTextBoxProperty As DependencyProperty = DependencyProperty.Register("StyleTextBox", GetType(Object), GetType(JaltaRioTextBox))
     Public Property StyleTextBox As Object
         Get
-            Return CType(GetValue(StyleTextBoxProperty), Object)
+            Return GetValue(StyleTextBoxProperty)
         End Get
         Set(value As Object)
             SetValue(StyleTextBoxProperty, value)
@@ -1284,7 +1284,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly ItemTemplateProperty As DependencyProperty = DependencyProperty.Register("ItemTemplate", GetType(Object), GetType(JaltaRioTextBox))
     Public Property ItemTemplate As Object
         Get
-            Return CType(GetValue(ItemTemplateProperty), Object)
+            Return GetValue(ItemTemplateProperty)
         End Get
         Set(value As Object)
             SetValue(ItemTemplateProperty, value)
@@ -1344,7 +1344,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly ValorPadraoProperty As DependencyProperty = DependencyProperty.Register("ValorPadrao", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, AddressOf ValorPadrao_Mudou))
     Public Property ValorPadrao As Object
         Get
-            Return CType(GetValue(ValorPadraoProperty), Object)
+            Return GetValue(ValorPadraoProperty)
         End Get
         Set(value As Object)
             SetValue(ValorPadraoProperty, value)
@@ -1460,7 +1460,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly HabilitadoProperty As DependencyProperty = DependencyProperty.Register("Habilitado", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, TextBox).IsEnabled = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
     Public Property Habilitado As Object
         Get
-            Return CType(GetValue(HabilitadoProperty), Object)
+            Return GetValue(HabilitadoProperty)
         End Get
         Set(value As Object)
             SetValue(HabilitadoProperty, value)
@@ -1470,7 +1470,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Campo_Alterado_EtiquetaProperty As DependencyProperty = DependencyProperty.Register("Campo_Alterado_Etiqueta", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Campo_Alterado_Etiqueta As Object
         Get
-            Return CType(GetValue(Campo_Alterado_EtiquetaProperty), Object)
+            Return GetValue(Campo_Alterado_EtiquetaProperty)
         End Get
         Set(value As Object)
             SetValue(Campo_Alterado_EtiquetaProperty, value)
@@ -1480,7 +1480,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly ComportamentoListBoxProperty As DependencyProperty = DependencyProperty.Register("ComportamentoListBox", GetType(Object), GetType(JaltaRioTextBox))
     Public Property ComportamentoListBox As Object
         Get
-            Return CType(GetValue(ComportamentoListBoxProperty), Object)
+            Return GetValue(ComportamentoListBoxProperty)
         End Get
         Set(value As Object)
             SetValue(ComportamentoListBoxProperty, value)
@@ -1530,7 +1530,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Exibir_LupaProperty As DependencyProperty = DependencyProperty.Register("Exibir_Lupa", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioTextBox).Mostrar_Lupa = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
     Public Property Exibir_Lupa As Object
         Get
-            Return CType(GetValue(Exibir_LupaProperty), Object)
+            Return GetValue(Exibir_LupaProperty)
         End Get
         Set(value As Object)
             SetValue(Exibir_LupaProperty, value)
@@ -1560,7 +1560,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly CorTituloProperty As DependencyProperty = DependencyProperty.Register("CorTitulo", GetType(Object), GetType(JaltaRioTextBox))
     Public Property CorTitulo As Object
         Get
-            Return CType(GetValue(CorTituloProperty), Object)
+            Return GetValue(CorTituloProperty)
         End Get
         Set(value As Object)
             SetValue(CorTituloProperty, value)
@@ -1570,7 +1570,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Habilita_BuscaProperty As DependencyProperty = DependencyProperty.Register("Habilita_Busca", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioTextBox).Mostrar_Lupa = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
     Public Property Habilita_Busca As Object
         Get
-            Return CType(GetValue(Habilita_BuscaProperty), Object)
+            Return GetValue(Habilita_BuscaProperty)
         End Get
         Set(value As Object)
             SetValue(Habilita_BuscaProperty, value)
@@ -1670,7 +1670,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly EditavelProperty As DependencyProperty = DependencyProperty.Register("Editavel", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, TextBox).IsReadOnly = Not Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
     Public Property Editavel As Object
         Get
-            Return CType(GetValue(EditavelProperty), Object)
+            Return GetValue(EditavelProperty)
         End Get
         Set(value As Object)
             SetValue(EditavelProperty, value)
@@ -1760,7 +1760,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Apenas_LeituraProperty As DependencyProperty = DependencyProperty.Register("Apenas_Leitura", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, TextBox).IsReadOnly = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
     Public Property Apenas_Leitura As Object
         Get
-            Return CType(GetValue(Apenas_LeituraProperty), Object)
+            Return GetValue(Apenas_LeituraProperty)
         End Get
         Set(value As Object)
             SetValue(Apenas_LeituraProperty, value)
@@ -1780,7 +1780,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Detalhe_Sub_TabelaProperty As DependencyProperty = DependencyProperty.Register("Detalhe_Sub_Tabela", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Detalhe_Sub_Tabela As Object
         Get
-            Return CType(GetValue(Detalhe_Sub_TabelaProperty), Object)
+            Return GetValue(Detalhe_Sub_TabelaProperty)
         End Get
         Set(value As Object)
             SetValue(Detalhe_Sub_TabelaProperty, value)
@@ -1830,7 +1830,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Estilo_Fundo_BordaProperty As DependencyProperty = DependencyProperty.Register("Estilo_Fundo_Borda", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Estilo_Fundo_Borda As Object
         Get
-            Return CType(GetValue(Estilo_Fundo_BordaProperty), Object)
+            Return GetValue(Estilo_Fundo_BordaProperty)
         End Get
         Set(value As Object)
             SetValue(Estilo_Fundo_BordaProperty, value)
@@ -1850,7 +1850,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly TipoNumeroProperty As DependencyProperty = DependencyProperty.Register("TipoNumero", GetType(Object), GetType(JaltaRioTextBox))
     Public Property TipoNumero As Object
         Get
-            Return CType(GetValue(TipoNumeroProperty), Object)
+            Return GetValue(TipoNumeroProperty)
         End Get
         Set(value As Object)
             SetValue(TipoNumeroProperty, value)
@@ -1930,7 +1930,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly CaixaAltaProperty As DependencyProperty = DependencyProperty.Register("CaixaAlta", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, TextBox).CharacterCasing = If(Regras_Validacao.Eh_Verdadeiro(e.NewValue), CharacterCasing.Upper, CharacterCasing.Normal)))
     Public Property CaixaAlta As Object
         Get
-            Return CType(GetValue(CaixaAltaProperty), Object)
+            Return GetValue(CaixaAltaProperty)
         End Get
         Set(value As Object)
             SetValue(CaixaAltaProperty, value)
@@ -1960,7 +1960,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly StringsBasesProperty As DependencyProperty = DependencyProperty.Register("StringsBases", GetType(Object), GetType(JaltaRioTextBox))
     Public Property StringsBases As Object
         Get
-            Return CType(GetValue(StringsBasesProperty), Object)
+            Return GetValue(StringsBasesProperty)
         End Get
         Set(value As Object)
             SetValue(StringsBasesProperty, value)
@@ -2020,7 +2020,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Binding_ChaveProperty As DependencyProperty = DependencyProperty.Register("Binding_Chave", GetType(Object), GetType(JaltaRioTextBox), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault))
     Public Property Binding_Chave As Object
         Get
-            Return CType(GetValue(Binding_ChaveProperty), Object)
+            Return GetValue(Binding_ChaveProperty)
         End Get
         Set(value As Object)
             SetValue(Binding_ChaveProperty, value)
@@ -2030,7 +2030,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Binding_DetalheProperty As DependencyProperty = DependencyProperty.Register("Binding_Detalhe", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Binding_Detalhe As Object
         Get
-            Return CType(GetValue(Binding_DetalheProperty), Object)
+            Return GetValue(Binding_DetalheProperty)
         End Get
         Set(value As Object)
             SetValue(Binding_DetalheProperty, value)
@@ -2042,7 +2042,7 @@ Public Class JaltaRioTextBox
         New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, Sub(d, e) CType(d, JaltaRioTextBox).Text = Convert.ToString(e.NewValue)))
     Public Property Binding As Object
         Get
-            Return CType(GetValue(BindingProperty), Object)
+            Return GetValue(BindingProperty)
         End Get
         Set(value As Object)
             SetValue(BindingProperty, value)
@@ -2122,7 +2122,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Detalhes_Sub_TabelaProperty As DependencyProperty = DependencyProperty.Register("Detalhes_Sub_Tabela", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, AddressOf Detalhes_Sub_Tabela_Mudou))
     Public Property Detalhes_Sub_Tabela As Object
         Get
-            Return CType(GetValue(Detalhes_Sub_TabelaProperty), Object)
+            Return GetValue(Detalhes_Sub_TabelaProperty)
         End Get
         Set(value As Object)
             SetValue(Detalhes_Sub_TabelaProperty, value)
@@ -2160,7 +2160,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Campos_Busca_AvancadaProperty As DependencyProperty = DependencyProperty.Register("Campos_Busca_Avancada", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Campos_Busca_Avancada As Object
         Get
-            Return CType(GetValue(Campos_Busca_AvancadaProperty), Object)
+            Return GetValue(Campos_Busca_AvancadaProperty)
         End Get
         Set(value As Object)
             SetValue(Campos_Busca_AvancadaProperty, value)
@@ -2180,7 +2180,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Numero_Filters_Busca_AvancadaProperty As DependencyProperty = DependencyProperty.Register("Numero_Filters_Busca_Avancada", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Numero_Filters_Busca_Avancada As Object
         Get
-            Return CType(GetValue(Numero_Filters_Busca_AvancadaProperty), Object)
+            Return GetValue(Numero_Filters_Busca_AvancadaProperty)
         End Get
         Set(value As Object)
             SetValue(Numero_Filters_Busca_AvancadaProperty, value)
@@ -2190,7 +2190,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Width_Colunas_Busca_AvancadaProperty As DependencyProperty = DependencyProperty.Register("Width_Colunas_Busca_Avancada", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Width_Colunas_Busca_Avancada As Object
         Get
-            Return CType(GetValue(Width_Colunas_Busca_AvancadaProperty), Object)
+            Return GetValue(Width_Colunas_Busca_AvancadaProperty)
         End Get
         Set(value As Object)
             SetValue(Width_Colunas_Busca_AvancadaProperty, value)
@@ -2230,7 +2230,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Beneath_Rectangle_BackgroundProperty As DependencyProperty = DependencyProperty.Register("Beneath_Rectangle_Background", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Beneath_Rectangle_Background As Object
         Get
-            Return CType(GetValue(Beneath_Rectangle_BackgroundProperty), Object)
+            Return GetValue(Beneath_Rectangle_BackgroundProperty)
         End Get
         Set(value As Object)
             SetValue(Beneath_Rectangle_BackgroundProperty, value)
@@ -2370,7 +2370,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly ReadOnlyProperty As DependencyProperty = DependencyProperty.Register("ReadOnly", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, TextBox).IsReadOnly = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
     Public Property [ReadOnly] As Object
         Get
-            Return CType(GetValue(ReadOnlyProperty), Object)
+            Return GetValue(ReadOnlyProperty)
         End Get
         Set(value As Object)
             SetValue(ReadOnlyProperty, value)
@@ -2580,7 +2580,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Texto_Auto_CompleteProperty As DependencyProperty = DependencyProperty.Register("Texto_Auto_Complete", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Texto_Auto_Complete As Object
         Get
-            Return CType(GetValue(Texto_Auto_CompleteProperty), Object)
+            Return GetValue(Texto_Auto_CompleteProperty)
         End Get
         Set(value As Object)
             SetValue(Texto_Auto_CompleteProperty, value)
@@ -2650,7 +2650,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly EnabledStateTriggerProperty As DependencyProperty = DependencyProperty.Register("EnabledStateTrigger", GetType(Object), GetType(JaltaRioTextBox))
     Public Property EnabledStateTrigger As Object
         Get
-            Return CType(GetValue(EnabledStateTriggerProperty), Object)
+            Return GetValue(EnabledStateTriggerProperty)
         End Get
         Set(value As Object)
             SetValue(EnabledStateTriggerProperty, value)
@@ -2740,7 +2740,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Forcar_Caixa_AltaProperty As DependencyProperty = DependencyProperty.Register("Forcar_Caixa_Alta", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, TextBox).CharacterCasing = If(Regras_Validacao.Eh_Verdadeiro(e.NewValue), CharacterCasing.Upper, CharacterCasing.Normal)))
     Public Property Forcar_Caixa_Alta As Object
         Get
-            Return CType(GetValue(Forcar_Caixa_AltaProperty), Object)
+            Return GetValue(Forcar_Caixa_AltaProperty)
         End Get
         Set(value As Object)
             SetValue(Forcar_Caixa_AltaProperty, value)
@@ -2752,7 +2752,7 @@ Public Class JaltaRioTextBox
                                                                                            Function(d, Valor) Regras_Numericas.No_Tipo_De(Valor, d.GetValue(ValueProperty))))
     Public Property Value As Object
         Get
-            Return CType(GetValue(ValueProperty), Object)
+            Return GetValue(ValueProperty)
         End Get
         Set(value As Object)
             SetValue(ValueProperty, value)
@@ -2812,7 +2812,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Maximo_CaracteresProperty As DependencyProperty = DependencyProperty.Register("Maximo_Caracteres", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) If IsNumeric(e.NewValue) Then CType(d, TextBox).MaxLength = CInt(e.NewValue)))
     Public Property Maximo_Caracteres As Object
         Get
-            Return CType(GetValue(Maximo_CaracteresProperty), Object)
+            Return GetValue(Maximo_CaracteresProperty)
         End Get
         Set(value As Object)
             SetValue(Maximo_CaracteresProperty, value)
@@ -2832,7 +2832,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly JaltaRio_MaxLengthProperty As DependencyProperty = DependencyProperty.Register("JaltaRio_MaxLength", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) If IsNumeric(e.NewValue) Then CType(d, TextBox).MaxLength = CInt(e.NewValue)))
     Public Property JaltaRio_MaxLength As Object
         Get
-            Return CType(GetValue(JaltaRio_MaxLengthProperty), Object)
+            Return GetValue(JaltaRio_MaxLengthProperty)
         End Get
         Set(value As Object)
             SetValue(JaltaRio_MaxLengthProperty, value)
@@ -2872,7 +2872,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Alerta_ToolTipProperty As DependencyProperty = DependencyProperty.Register("Alerta_ToolTip", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Alerta_ToolTip As Object
         Get
-            Return CType(GetValue(Alerta_ToolTipProperty), Object)
+            Return GetValue(Alerta_ToolTipProperty)
         End Get
         Set(value As Object)
             SetValue(Alerta_ToolTipProperty, value)
@@ -2882,7 +2882,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Alerta_ToolTipTemplateProperty As DependencyProperty = DependencyProperty.Register("Alerta_ToolTipTemplate", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Alerta_ToolTipTemplate As Object
         Get
-            Return CType(GetValue(Alerta_ToolTipTemplateProperty), Object)
+            Return GetValue(Alerta_ToolTipTemplateProperty)
         End Get
         Set(value As Object)
             SetValue(Alerta_ToolTipTemplateProperty, value)
@@ -2912,7 +2912,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly WatermarkProperty As DependencyProperty = DependencyProperty.Register("Watermark", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Watermark As Object
         Get
-            Return CType(GetValue(WatermarkProperty), Object)
+            Return GetValue(WatermarkProperty)
         End Get
         Set(value As Object)
             SetValue(WatermarkProperty, value)
@@ -3172,7 +3172,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly ValorBindProperty As DependencyProperty = DependencyProperty.Register("ValorBind", GetType(Object), GetType(JaltaRioTextBox))
     Public Property ValorBind As Object
         Get
-            Return CType(GetValue(ValorBindProperty), Object)
+            Return GetValue(ValorBindProperty)
         End Get
         Set(value As Object)
             SetValue(ValorBindProperty, value)
@@ -3242,7 +3242,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Text_MarginProperty As DependencyProperty = DependencyProperty.Register("Text_Margin", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Text_Margin As Object
         Get
-            Return CType(GetValue(Text_MarginProperty), Object)
+            Return GetValue(Text_MarginProperty)
         End Get
         Set(value As Object)
             SetValue(Text_MarginProperty, value)
@@ -3252,7 +3252,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Valor_PesquisaProperty As DependencyProperty = DependencyProperty.Register("Valor_Pesquisa", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Valor_Pesquisa As Object
         Get
-            Return CType(GetValue(Valor_PesquisaProperty), Object)
+            Return GetValue(Valor_PesquisaProperty)
         End Get
         Set(value As Object)
             SetValue(Valor_PesquisaProperty, value)
@@ -3402,7 +3402,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly JaltaRio_IgnoraAtalhoProperty As DependencyProperty = DependencyProperty.Register("JaltaRio_IgnoraAtalho", GetType(Object), GetType(JaltaRioTextBox))
     Public Property JaltaRio_IgnoraAtalho As Object
         Get
-            Return CType(GetValue(JaltaRio_IgnoraAtalhoProperty), Object)
+            Return GetValue(JaltaRio_IgnoraAtalhoProperty)
         End Get
         Set(value As Object)
             SetValue(JaltaRio_IgnoraAtalhoProperty, value)
@@ -3462,7 +3462,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly TextoBindingProperty As DependencyProperty = DependencyProperty.Register("TextoBinding", GetType(Object), GetType(JaltaRioTextBox))
     Public Property TextoBinding As Object
         Get
-            Return CType(GetValue(TextoBindingProperty), Object)
+            Return GetValue(TextoBindingProperty)
         End Get
         Set(value As Object)
             SetValue(TextoBindingProperty, value)
@@ -3472,7 +3472,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Mostra_LupaProperty As DependencyProperty = DependencyProperty.Register("Mostra_Lupa", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioTextBox).Mostrar_Lupa = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
     Public Property Mostra_Lupa As Object
         Get
-            Return CType(GetValue(Mostra_LupaProperty), Object)
+            Return GetValue(Mostra_LupaProperty)
         End Get
         Set(value As Object)
             SetValue(Mostra_LupaProperty, value)
@@ -3522,7 +3522,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Foco_Controle_AnteriorProperty As DependencyProperty = DependencyProperty.Register("Foco_Controle_Anterior", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Foco_Controle_Anterior As Object
         Get
-            Return CType(GetValue(Foco_Controle_AnteriorProperty), Object)
+            Return GetValue(Foco_Controle_AnteriorProperty)
         End Get
         Set(value As Object)
             SetValue(Foco_Controle_AnteriorProperty, value)
@@ -3532,7 +3532,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Texto_SugestaoProperty As DependencyProperty = DependencyProperty.Register("Texto_Sugestao", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Texto_Sugestao As Object
         Get
-            Return CType(GetValue(Texto_SugestaoProperty), Object)
+            Return GetValue(Texto_SugestaoProperty)
         End Get
         Set(value As Object)
             SetValue(Texto_SugestaoProperty, value)
@@ -3562,7 +3562,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Relacao_DetailProperty As DependencyProperty = DependencyProperty.Register("Relacao_Detail", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, AddressOf Detalhes_Sub_Tabela_Mudou))
     Public Property Relacao_Detail As Object
         Get
-            Return CType(GetValue(Relacao_DetailProperty), Object)
+            Return GetValue(Relacao_DetailProperty)
         End Get
         Set(value As Object)
             SetValue(Relacao_DetailProperty, value)
@@ -3582,7 +3582,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly ControlTemplate_MascaraProperty As DependencyProperty = DependencyProperty.Register("ControlTemplate_Mascara", GetType(Object), GetType(JaltaRioTextBox))
     Public Property ControlTemplate_Mascara As Object
         Get
-            Return CType(GetValue(ControlTemplate_MascaraProperty), Object)
+            Return GetValue(ControlTemplate_MascaraProperty)
         End Get
         Set(value As Object)
             SetValue(ControlTemplate_MascaraProperty, value)
@@ -3732,7 +3732,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly LetraMaiusculaProperty As DependencyProperty = DependencyProperty.Register("LetraMaiuscula", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, TextBox).CharacterCasing = If(Regras_Validacao.Eh_Verdadeiro(e.NewValue), CharacterCasing.Upper, CharacterCasing.Normal)))
     Public Property LetraMaiuscula As Object
         Get
-            Return CType(GetValue(LetraMaiusculaProperty), Object)
+            Return GetValue(LetraMaiusculaProperty)
         End Get
         Set(value As Object)
             SetValue(LetraMaiusculaProperty, value)
@@ -3802,7 +3802,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly IsRequiredProperty As DependencyProperty = DependencyProperty.Register("IsRequired", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioTextBox).Campo_Obrigatorio = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
     Public Property IsRequired As Object
         Get
-            Return CType(GetValue(IsRequiredProperty), Object)
+            Return GetValue(IsRequiredProperty)
         End Get
         Set(value As Object)
             SetValue(IsRequiredProperty, value)
@@ -3812,7 +3812,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly BusyProperty As DependencyProperty = DependencyProperty.Register("Busy", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Busy As Object
         Get
-            Return CType(GetValue(BusyProperty), Object)
+            Return GetValue(BusyProperty)
         End Get
         Set(value As Object)
             SetValue(BusyProperty, value)
@@ -3822,7 +3822,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly DetalheProperty As DependencyProperty = DependencyProperty.Register("Detalhe", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Detalhe As Object
         Get
-            Return CType(GetValue(DetalheProperty), Object)
+            Return GetValue(DetalheProperty)
         End Get
         Set(value As Object)
             SetValue(DetalheProperty, value)
@@ -3882,7 +3882,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Cadastro_SelecionadoProperty As DependencyProperty = DependencyProperty.Register("Cadastro_Selecionado", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Cadastro_Selecionado As Object
         Get
-            Return CType(GetValue(Cadastro_SelecionadoProperty), Object)
+            Return GetValue(Cadastro_SelecionadoProperty)
         End Get
         Set(value As Object)
             SetValue(Cadastro_SelecionadoProperty, value)
@@ -3892,7 +3892,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Valor_DigitadoProperty As DependencyProperty = DependencyProperty.Register("Valor_Digitado", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Valor_Digitado As Object
         Get
-            Return CType(GetValue(Valor_DigitadoProperty), Object)
+            Return GetValue(Valor_DigitadoProperty)
         End Get
         Set(value As Object)
             SetValue(Valor_DigitadoProperty, value)
@@ -3902,7 +3902,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Valor_SelecionadoProperty As DependencyProperty = DependencyProperty.Register("Valor_Selecionado", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Valor_Selecionado As Object
         Get
-            Return CType(GetValue(Valor_SelecionadoProperty), Object)
+            Return GetValue(Valor_SelecionadoProperty)
         End Get
         Set(value As Object)
             SetValue(Valor_SelecionadoProperty, value)
@@ -3972,7 +3972,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Banco_DadosProperty As DependencyProperty = DependencyProperty.Register("Banco_Dados", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Banco_Dados As Object
         Get
-            Return CType(GetValue(Banco_DadosProperty), Object)
+            Return GetValue(Banco_DadosProperty)
         End Get
         Set(value As Object)
             SetValue(Banco_DadosProperty, value)
@@ -3982,7 +3982,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly DisplayMemberBindingProperty As DependencyProperty = DependencyProperty.Register("DisplayMemberBinding", GetType(Object), GetType(JaltaRioTextBox))
     Public Property DisplayMemberBinding As Object
         Get
-            Return CType(GetValue(DisplayMemberBindingProperty), Object)
+            Return GetValue(DisplayMemberBindingProperty)
         End Get
         Set(value As Object)
             SetValue(DisplayMemberBindingProperty, value)
@@ -4102,7 +4102,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Style_DetalheProperty As DependencyProperty = DependencyProperty.Register("Style_Detalhe", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Style_Detalhe As Object
         Get
-            Return CType(GetValue(Style_DetalheProperty), Object)
+            Return GetValue(Style_DetalheProperty)
         End Get
         Set(value As Object)
             SetValue(Style_DetalheProperty, value)
@@ -4112,7 +4112,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly BusinessObjectHostDataTypeProperty As DependencyProperty = DependencyProperty.Register("BusinessObjectHostDataType", GetType(Object), GetType(JaltaRioTextBox))
     Public Property BusinessObjectHostDataType As Object
         Get
-            Return CType(GetValue(BusinessObjectHostDataTypeProperty), Object)
+            Return GetValue(BusinessObjectHostDataTypeProperty)
         End Get
         Set(value As Object)
             SetValue(BusinessObjectHostDataTypeProperty, value)
@@ -4172,7 +4172,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Mostra_Botao_LupaProperty As DependencyProperty = DependencyProperty.Register("Mostra_Botao_Lupa", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioTextBox).Mostrar_Lupa = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
     Public Property Mostra_Botao_Lupa As Object
         Get
-            Return CType(GetValue(Mostra_Botao_LupaProperty), Object)
+            Return GetValue(Mostra_Botao_LupaProperty)
         End Get
         Set(value As Object)
             SetValue(Mostra_Botao_LupaProperty, value)
@@ -4252,7 +4252,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Proxima_Tecla_EnterProperty As DependencyProperty = DependencyProperty.Register("Proxima_Tecla_Enter", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Proxima_Tecla_Enter As Object
         Get
-            Return CType(GetValue(Proxima_Tecla_EnterProperty), Object)
+            Return GetValue(Proxima_Tecla_EnterProperty)
         End Get
         Set(value As Object)
             SetValue(Proxima_Tecla_EnterProperty, value)
@@ -4262,7 +4262,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Commit_AutomaticoProperty As DependencyProperty = DependencyProperty.Register("Commit_Automatico", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Commit_Automatico As Object
         Get
-            Return CType(GetValue(Commit_AutomaticoProperty), Object)
+            Return GetValue(Commit_AutomaticoProperty)
         End Get
         Set(value As Object)
             SetValue(Commit_AutomaticoProperty, value)
@@ -4272,7 +4272,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Lookup_Select_Ao_EntrarProperty As DependencyProperty = DependencyProperty.Register("Lookup_Select_Ao_Entrar", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Lookup_Select_Ao_Entrar As Object
         Get
-            Return CType(GetValue(Lookup_Select_Ao_EntrarProperty), Object)
+            Return GetValue(Lookup_Select_Ao_EntrarProperty)
         End Get
         Set(value As Object)
             SetValue(Lookup_Select_Ao_EntrarProperty, value)
@@ -4482,7 +4482,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Text_InfoAdicionalBuscaProperty As DependencyProperty = DependencyProperty.Register("Text_InfoAdicionalBusca", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Text_InfoAdicionalBusca As Object
         Get
-            Return CType(GetValue(Text_InfoAdicionalBuscaProperty), Object)
+            Return GetValue(Text_InfoAdicionalBuscaProperty)
         End Get
         Set(value As Object)
             SetValue(Text_InfoAdicionalBuscaProperty, value)
@@ -4602,7 +4602,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly EhSomenteLeituraProperty As DependencyProperty = DependencyProperty.Register("EhSomenteLeitura", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, TextBox).IsReadOnly = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
     Public Property EhSomenteLeitura As Object
         Get
-            Return CType(GetValue(EhSomenteLeituraProperty), Object)
+            Return GetValue(EhSomenteLeituraProperty)
         End Get
         Set(value As Object)
             SetValue(EhSomenteLeituraProperty, value)
@@ -4632,7 +4632,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly DetalhesProperty As DependencyProperty = DependencyProperty.Register("Detalhes", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, AddressOf Detalhes_Sub_Tabela_Mudou))
     Public Property Detalhes As Object
         Get
-            Return CType(GetValue(DetalhesProperty), Object)
+            Return GetValue(DetalhesProperty)
         End Get
         Set(value As Object)
             SetValue(DetalhesProperty, value)
@@ -4702,7 +4702,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Binding_PropriedadeProperty As DependencyProperty = DependencyProperty.Register("Binding_Propriedade", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Binding_Propriedade As Object
         Get
-            Return CType(GetValue(Binding_PropriedadeProperty), Object)
+            Return GetValue(Binding_PropriedadeProperty)
         End Get
         Set(value As Object)
             SetValue(Binding_PropriedadeProperty, value)
@@ -4712,7 +4712,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Binding_SalvarProperty As DependencyProperty = DependencyProperty.Register("Binding_Salvar", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Binding_Salvar As Object
         Get
-            Return CType(GetValue(Binding_SalvarProperty), Object)
+            Return GetValue(Binding_SalvarProperty)
         End Get
         Set(value As Object)
             SetValue(Binding_SalvarProperty, value)
@@ -4732,7 +4732,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Text_Busca_RespostaProperty As DependencyProperty = DependencyProperty.Register("Text_Busca_Resposta", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Text_Busca_Resposta As Object
         Get
-            Return CType(GetValue(Text_Busca_RespostaProperty), Object)
+            Return GetValue(Text_Busca_RespostaProperty)
         End Get
         Set(value As Object)
             SetValue(Text_Busca_RespostaProperty, value)
@@ -4752,7 +4752,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Data_ContextProperty As DependencyProperty = DependencyProperty.Register("Data_Context", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Data_Context As Object
         Get
-            Return CType(GetValue(Data_ContextProperty), Object)
+            Return GetValue(Data_ContextProperty)
         End Get
         Set(value As Object)
             SetValue(Data_ContextProperty, value)
@@ -5022,7 +5022,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly DataObjectProperty As DependencyProperty = DependencyProperty.Register("DataObject", GetType(Object), GetType(JaltaRioTextBox))
     Public Property DataObject As Object
         Get
-            Return CType(GetValue(DataObjectProperty), Object)
+            Return GetValue(DataObjectProperty)
         End Get
         Set(value As Object)
             SetValue(DataObjectProperty, value)
@@ -5080,7 +5080,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Classe_DadosProperty As DependencyProperty = DependencyProperty.Register("Classe_Dados", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Classe_Dados As Object
         Get
-            Return CType(GetValue(Classe_DadosProperty), Object)
+            Return GetValue(Classe_DadosProperty)
         End Get
         Set(value As Object)
             SetValue(Classe_DadosProperty, value)
@@ -5100,7 +5100,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Valor_ChaveProperty As DependencyProperty = DependencyProperty.Register("Valor_Chave", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Valor_Chave As Object
         Get
-            Return CType(GetValue(Valor_ChaveProperty), Object)
+            Return GetValue(Valor_ChaveProperty)
         End Get
         Set(value As Object)
             SetValue(Valor_ChaveProperty, value)
@@ -5110,7 +5110,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Valor_DetalheProperty As DependencyProperty = DependencyProperty.Register("Valor_Detalhe", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Valor_Detalhe As Object
         Get
-            Return CType(GetValue(Valor_DetalheProperty), Object)
+            Return GetValue(Valor_DetalheProperty)
         End Get
         Set(value As Object)
             SetValue(Valor_DetalheProperty, value)
@@ -5140,7 +5140,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Text_ChaveProperty As DependencyProperty = DependencyProperty.Register("Text_Chave", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Text_Chave As Object
         Get
-            Return CType(GetValue(Text_ChaveProperty), Object)
+            Return GetValue(Text_ChaveProperty)
         End Get
         Set(value As Object)
             SetValue(Text_ChaveProperty, value)
@@ -5160,7 +5160,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly ControladorProperty As DependencyProperty = DependencyProperty.Register("Controlador", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Controlador As Object
         Get
-            Return CType(GetValue(ControladorProperty), Object)
+            Return GetValue(ControladorProperty)
         End Get
         Set(value As Object)
             SetValue(ControladorProperty, value)
@@ -5420,7 +5420,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Mouse_Over_LongDescriptionProperty As DependencyProperty = DependencyProperty.Register("Mouse_Over_LongDescription", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Mouse_Over_LongDescription As Object
         Get
-            Return CType(GetValue(Mouse_Over_LongDescriptionProperty), Object)
+            Return GetValue(Mouse_Over_LongDescriptionProperty)
         End Get
         Set(value As Object)
             SetValue(Mouse_Over_LongDescriptionProperty, value)
@@ -5440,7 +5440,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Validar_EntradaProperty As DependencyProperty = DependencyProperty.Register("Validar_Entrada", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Validar_Entrada As Object
         Get
-            Return CType(GetValue(Validar_EntradaProperty), Object)
+            Return GetValue(Validar_EntradaProperty)
         End Get
         Set(value As Object)
             SetValue(Validar_EntradaProperty, value)
@@ -5450,7 +5450,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Is_Read_OnlyProperty As DependencyProperty = DependencyProperty.Register("Is_Read_Only", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, TextBox).IsReadOnly = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
     Public Property Is_Read_Only As Object
         Get
-            Return CType(GetValue(Is_Read_OnlyProperty), Object)
+            Return GetValue(Is_Read_OnlyProperty)
         End Get
         Set(value As Object)
             SetValue(Is_Read_OnlyProperty, value)
@@ -5470,7 +5470,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Lupa_VisibleProperty As DependencyProperty = DependencyProperty.Register("Lupa_Visible", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioTextBox).Mostrar_Lupa = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
     Public Property Lupa_Visible As Object
         Get
-            Return CType(GetValue(Lupa_VisibleProperty), Object)
+            Return GetValue(Lupa_VisibleProperty)
         End Get
         Set(value As Object)
             SetValue(Lupa_VisibleProperty, value)
@@ -5520,7 +5520,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly IconeProperty As DependencyProperty = DependencyProperty.Register("Icone", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Icone As Object
         Get
-            Return CType(GetValue(IconeProperty), Object)
+            Return GetValue(IconeProperty)
         End Get
         Set(value As Object)
             SetValue(IconeProperty, value)
@@ -5530,7 +5530,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Text_FieldProperty As DependencyProperty = DependencyProperty.Register("Text_Field", GetType(Object), GetType(JaltaRioTextBox), New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, Sub(d, e) If CType(d, TextBox).Text <> Convert.ToString(e.NewValue) Then CType(d, TextBox).Text = Convert.ToString(e.NewValue)))
     Public Property Text_Field As Object
         Get
-            Return CType(GetValue(Text_FieldProperty), Object)
+            Return GetValue(Text_FieldProperty)
         End Get
         Set(value As Object)
             SetValue(Text_FieldProperty, value)
@@ -5540,7 +5540,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly TabProperty As DependencyProperty = DependencyProperty.Register("Tab", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Tab As Object
         Get
-            Return CType(GetValue(TabProperty), Object)
+            Return GetValue(TabProperty)
         End Get
         Set(value As Object)
             SetValue(TabProperty, value)
@@ -5650,7 +5650,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Preenchimento_ObrigatorioProperty As DependencyProperty = DependencyProperty.Register("Preenchimento_Obrigatorio", GetType(Object), GetType(JaltaRioTextBox), New PropertyMetadata(Nothing, Sub(d, e) CType(d, JaltaRioTextBox).Campo_Obrigatorio = Regras_Validacao.Eh_Verdadeiro(e.NewValue)))
     Public Property Preenchimento_Obrigatorio As Object
         Get
-            Return CType(GetValue(Preenchimento_ObrigatorioProperty), Object)
+            Return GetValue(Preenchimento_ObrigatorioProperty)
         End Get
         Set(value As Object)
             SetValue(Preenchimento_ObrigatorioProperty, value)
@@ -5750,7 +5750,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Button_Image_MaterialProperty As DependencyProperty = DependencyProperty.Register("Button_Image_Material", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Button_Image_Material As Object
         Get
-            Return CType(GetValue(Button_Image_MaterialProperty), Object)
+            Return GetValue(Button_Image_MaterialProperty)
         End Get
         Set(value As Object)
             SetValue(Button_Image_MaterialProperty, value)
@@ -5760,7 +5760,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly DefaultViewProperty As DependencyProperty = DependencyProperty.Register("DefaultView", GetType(Object), GetType(JaltaRioTextBox))
     Public Property DefaultView As Object
         Get
-            Return CType(GetValue(DefaultViewProperty), Object)
+            Return GetValue(DefaultViewProperty)
         End Get
         Set(value As Object)
             SetValue(DefaultViewProperty, value)
@@ -5770,7 +5770,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Vezes_PadraoProperty As DependencyProperty = DependencyProperty.Register("Vezes_Padrao", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Vezes_Padrao As Object
         Get
-            Return CType(GetValue(Vezes_PadraoProperty), Object)
+            Return GetValue(Vezes_PadraoProperty)
         End Get
         Set(value As Object)
             SetValue(Vezes_PadraoProperty, value)
@@ -5780,7 +5780,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Height_ModeProperty As DependencyProperty = DependencyProperty.Register("Height_Mode", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Height_Mode As Object
         Get
-            Return CType(GetValue(Height_ModeProperty), Object)
+            Return GetValue(Height_ModeProperty)
         End Get
         Set(value As Object)
             SetValue(Height_ModeProperty, value)
@@ -5790,7 +5790,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly EntidadeDataContextProperty As DependencyProperty = DependencyProperty.Register("EntidadeDataContext", GetType(Object), GetType(JaltaRioTextBox))
     Public Property EntidadeDataContext As Object
         Get
-            Return CType(GetValue(EntidadeDataContextProperty), Object)
+            Return GetValue(EntidadeDataContextProperty)
         End Get
         Set(value As Object)
             SetValue(EntidadeDataContextProperty, value)
@@ -5800,7 +5800,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly CampoObrigatorioProperty As DependencyProperty = DependencyProperty.Register("CampoObrigatorio", GetType(Object), GetType(JaltaRioTextBox))
     Public Property CampoObrigatorio As Object
         Get
-            Return CType(GetValue(CampoObrigatorioProperty), Object)
+            Return GetValue(CampoObrigatorioProperty)
         End Get
         Set(value As Object)
             SetValue(CampoObrigatorioProperty, value)
@@ -5810,7 +5810,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly DisplayNameProperty As DependencyProperty = DependencyProperty.Register("DisplayName", GetType(Object), GetType(JaltaRioTextBox))
     Public Property DisplayName As Object
         Get
-            Return CType(GetValue(DisplayNameProperty), Object)
+            Return GetValue(DisplayNameProperty)
         End Get
         Set(value As Object)
             SetValue(DisplayNameProperty, value)
@@ -5820,7 +5820,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly RelacionadoProperty As DependencyProperty = DependencyProperty.Register("Relacionado", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Relacionado As Object
         Get
-            Return CType(GetValue(RelacionadoProperty), Object)
+            Return GetValue(RelacionadoProperty)
         End Get
         Set(value As Object)
             SetValue(RelacionadoProperty, value)
@@ -5830,7 +5830,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Style_IS_TextBoxProperty As DependencyProperty = DependencyProperty.Register("Style_IS_TextBox", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Style_IS_TextBox As Object
         Get
-            Return CType(GetValue(Style_IS_TextBoxProperty), Object)
+            Return GetValue(Style_IS_TextBoxProperty)
         End Get
         Set(value As Object)
             SetValue(Style_IS_TextBoxProperty, value)
@@ -5840,7 +5840,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Con_AdicionalProperty As DependencyProperty = DependencyProperty.Register("Con_Adicional", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Con_Adicional As Object
         Get
-            Return CType(GetValue(Con_AdicionalProperty), Object)
+            Return GetValue(Con_AdicionalProperty)
         End Get
         Set(value As Object)
             SetValue(Con_AdicionalProperty, value)
@@ -5850,7 +5850,7 @@ Public Class JaltaRioTextBox
     Public Shared ReadOnly Text_Box_BindingProperty As DependencyProperty = DependencyProperty.Register("Text_Box_Binding", GetType(Object), GetType(JaltaRioTextBox))
     Public Property Text_Box_Binding As Object
         Get
-            Return CType(GetValue(Text_Box_BindingProperty), Object)
+            Return GetValue(Text_Box_BindingProperty)
         End Get
         Set(value As Object)
             SetValue(Text_Box_BindingProperty, value)

@@ -235,7 +235,7 @@ Public Class JaltaRioTextBoxNumerico
     Public Shared ReadOnly PrecisaoProperty As DependencyProperty = DependencyProperty.Register("Precisao", GetType(Object), GetType(JaltaRioTextBoxNumerico), New PropertyMetadata(Nothing, Sub(d, e) If IsNumeric(e.NewValue) Then CType(d, JaltaRioTextBoxNumerico).Casas_Decimais = CInt(e.NewValue)))
     Public Property Precisao As Object
         Get
-            Return CType(GetValue(PrecisaoProperty), Object)
+            Return GetValue(PrecisaoProperty)
         End Get
         Set(value As Object)
             SetValue(PrecisaoProperty, value)
@@ -335,7 +335,7 @@ Public Class JaltaRioTextBoxNumerico
     Public Shared ReadOnly Numero_Casas_DecimaisProperty As DependencyProperty = DependencyProperty.Register("Numero_Casas_Decimais", GetType(Object), GetType(JaltaRioTextBoxNumerico), New PropertyMetadata(Nothing, Sub(d, e) If IsNumeric(e.NewValue) Then CType(d, JaltaRioTextBoxNumerico).Casas_Decimais = CInt(e.NewValue)))
     Public Property Numero_Casas_Decimais As Object
         Get
-            Return CType(GetValue(Numero_Casas_DecimaisProperty), Object)
+            Return GetValue(Numero_Casas_DecimaisProperty)
         End Get
         Set(value As Object)
             SetValue(Numero_Casas_DecimaisProperty, value)
@@ -445,7 +445,7 @@ Public Class JaltaRioTextBoxNumerico
     Public Shared ReadOnly MaxValueProperty As DependencyProperty = DependencyProperty.Register("MaxValue", GetType(Object), GetType(JaltaRioTextBoxNumerico), New PropertyMetadata(Nothing, Sub(d, e) If e.NewValue IsNot Nothing Then CType(d, JaltaRioTextBoxNumerico).Valor_Maximo = Regras_Numericas.Converter(Convert.ToString(e.NewValue))))
     Public Property MaxValue As Object
         Get
-            Return CType(GetValue(MaxValueProperty), Object)
+            Return GetValue(MaxValueProperty)
         End Get
         Set(value As Object)
             SetValue(MaxValueProperty, value)
@@ -457,7 +457,7 @@ Public Class JaltaRioTextBoxNumerico
         New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, Sub(d, e) If e.NewValue IsNot Nothing Then CType(d, JaltaRioTextBoxNumerico).Valor = Convert.ToDecimal(e.NewValue)))
     Public Property Binding_Propriedade_Dependencia As Object
         Get
-            Return CType(GetValue(Binding_Propriedade_DependenciaProperty), Object)
+            Return GetValue(Binding_Propriedade_DependenciaProperty)
         End Get
         Set(value As Object)
             SetValue(Binding_Propriedade_DependenciaProperty, value)
@@ -467,7 +467,7 @@ Public Class JaltaRioTextBoxNumerico
     Public Shared ReadOnly IntegerProperty As DependencyProperty = DependencyProperty.Register("Integer", GetType(Object), GetType(JaltaRioTextBoxNumerico))
     Public Property [Integer] As Object
         Get
-            Return CType(GetValue(IntegerProperty), Object)
+            Return GetValue(IntegerProperty)
         End Get
         Set(value As Object)
             SetValue(IntegerProperty, value)
@@ -477,7 +477,7 @@ Public Class JaltaRioTextBoxNumerico
     Public Shared ReadOnly Total_DecimaisProperty As DependencyProperty = DependencyProperty.Register("Total_Decimais", GetType(Object), GetType(JaltaRioTextBoxNumerico), New PropertyMetadata(Nothing, Sub(d, e) If IsNumeric(e.NewValue) Then CType(d, JaltaRioTextBoxNumerico).Casas_Decimais = CInt(e.NewValue)))
     Public Property Total_Decimais As Object
         Get
-            Return CType(GetValue(Total_DecimaisProperty), Object)
+            Return GetValue(Total_DecimaisProperty)
         End Get
         Set(value As Object)
             SetValue(Total_DecimaisProperty, value)
@@ -517,7 +517,7 @@ Public Class JaltaRioTextBoxNumerico
     Public Shared ReadOnly ValorMinimoProperty As DependencyProperty = DependencyProperty.Register("ValorMinimo", GetType(Object), GetType(JaltaRioTextBoxNumerico), New PropertyMetadata(Nothing, Sub(d, e) If e.NewValue IsNot Nothing Then CType(d, JaltaRioTextBoxNumerico).Valor_Minimo = Regras_Numericas.Converter(Convert.ToString(e.NewValue))))
     Public Property ValorMinimo As Object
         Get
-            Return CType(GetValue(ValorMinimoProperty), Object)
+            Return GetValue(ValorMinimoProperty)
         End Get
         Set(value As Object)
             SetValue(ValorMinimoProperty, value)
@@ -637,7 +637,7 @@ Public Class JaltaRioTextBoxNumerico
     Public Shared ReadOnly JaltaRioDropDownButton_IsOpenProperty As DependencyProperty = DependencyProperty.Register("JaltaRioDropDownButton_IsOpen", GetType(Object), GetType(JaltaRioTextBoxNumerico))
     Public Property JaltaRioDropDownButton_IsOpen As Object
         Get
-            Return CType(GetValue(JaltaRioDropDownButton_IsOpenProperty), Object)
+            Return GetValue(JaltaRioDropDownButton_IsOpenProperty)
         End Get
         Set(value As Object)
             SetValue(JaltaRioDropDownButton_IsOpenProperty, value)
@@ -647,7 +647,7 @@ Public Class JaltaRioTextBoxNumerico
     Public Shared ReadOnly JaltaRioNumericUpDown_IncrementProperty As DependencyProperty = DependencyProperty.Register("JaltaRioNumericUpDown_Increment", GetType(Object), GetType(JaltaRioTextBoxNumerico))
     Public Property JaltaRioNumericUpDown_Increment As Object
         Get
-            Return CType(GetValue(JaltaRioNumericUpDown_IncrementProperty), Object)
+            Return GetValue(JaltaRioNumericUpDown_IncrementProperty)
         End Get
         Set(value As Object)
             SetValue(JaltaRioNumericUpDown_IncrementProperty, value)
@@ -657,7 +657,7 @@ Public Class JaltaRioTextBoxNumerico
     Public Shared ReadOnly Nome_do_SplashProperty As DependencyProperty = DependencyProperty.Register("Nome_do_Splash", GetType(Object), GetType(JaltaRioTextBoxNumerico))
     Public Property Nome_do_Splash As Object
         Get
-            Return CType(GetValue(Nome_do_SplashProperty), Object)
+            Return GetValue(Nome_do_SplashProperty)
         End Get
         Set(value As Object)
             SetValue(Nome_do_SplashProperty, value)
@@ -667,7 +667,7 @@ Public Class JaltaRioTextBoxNumerico
     Public Shared ReadOnly PadrãoProperty As DependencyProperty = DependencyProperty.Register("Padrão", GetType(Object), GetType(JaltaRioTextBoxNumerico))
     Public Property Padrão As Object
         Get
-            Return CType(GetValue(PadrãoProperty), Object)
+            Return GetValue(PadrãoProperty)
         End Get
         Set(value As Object)
             SetValue(PadrãoProperty, value)
@@ -687,7 +687,7 @@ Public Class JaltaRioTextBoxNumerico
     Public Shared ReadOnly ControleVisivelProperty As DependencyProperty = DependencyProperty.Register("ControleVisivel", GetType(Object), GetType(JaltaRioTextBoxNumerico))
     Public Property ControleVisivel As Object
         Get
-            Return CType(GetValue(ControleVisivelProperty), Object)
+            Return GetValue(ControleVisivelProperty)
         End Get
         Set(value As Object)
             SetValue(ControleVisivelProperty, value)
@@ -777,7 +777,7 @@ Public Class JaltaRioTextBoxNumerico
     Public Shared ReadOnly MaximumProperty As DependencyProperty = DependencyProperty.Register("Maximum", GetType(Object), GetType(JaltaRioTextBoxNumerico), New PropertyMetadata(Nothing, Sub(d, e) If e.NewValue IsNot Nothing Then CType(d, JaltaRioTextBoxNumerico).Valor_Maximo = Regras_Numericas.Converter(Convert.ToString(e.NewValue))))
     Public Property Maximum As Object
         Get
-            Return CType(GetValue(MaximumProperty), Object)
+            Return GetValue(MaximumProperty)
         End Get
         Set(value As Object)
             SetValue(MaximumProperty, value)
@@ -787,7 +787,7 @@ Public Class JaltaRioTextBoxNumerico
     Public Shared ReadOnly Font_TextoProperty As DependencyProperty = DependencyProperty.Register("Font_Texto", GetType(Object), GetType(JaltaRioTextBoxNumerico))
     Public Property Font_Texto As Object
         Get
-            Return CType(GetValue(Font_TextoProperty), Object)
+            Return GetValue(Font_TextoProperty)
         End Get
         Set(value As Object)
             SetValue(Font_TextoProperty, value)
@@ -827,7 +827,7 @@ Public Class JaltaRioTextBoxNumerico
     Public Shared ReadOnly SomenteLeituraProperty As DependencyProperty = DependencyProperty.Register("SomenteLeitura", GetType(Object), GetType(JaltaRioTextBoxNumerico))
     Public Property SomenteLeitura As Object
         Get
-            Return CType(GetValue(SomenteLeituraProperty), Object)
+            Return GetValue(SomenteLeituraProperty)
         End Get
         Set(value As Object)
             SetValue(SomenteLeituraProperty, value)
@@ -837,7 +837,7 @@ Public Class JaltaRioTextBoxNumerico
     Public Shared ReadOnly Gerenciador_Menu_Botao_DireitoProperty As DependencyProperty = DependencyProperty.Register("Gerenciador_Menu_Botao_Direito", GetType(Object), GetType(JaltaRioTextBoxNumerico))
     Public Property Gerenciador_Menu_Botao_Direito As Object
         Get
-            Return CType(GetValue(Gerenciador_Menu_Botao_DireitoProperty), Object)
+            Return GetValue(Gerenciador_Menu_Botao_DireitoProperty)
         End Get
         Set(value As Object)
             SetValue(Gerenciador_Menu_Botao_DireitoProperty, value)
@@ -947,7 +947,7 @@ Public Class JaltaRioTextBoxNumerico
     Public Shared ReadOnly Ctrl_Foco_EnterProperty As DependencyProperty = DependencyProperty.Register("Ctrl_Foco_Enter", GetType(Object), GetType(JaltaRioTextBoxNumerico))
     Public Property Ctrl_Foco_Enter As Object
         Get
-            Return CType(GetValue(Ctrl_Foco_EnterProperty), Object)
+            Return GetValue(Ctrl_Foco_EnterProperty)
         End Get
         Set(value As Object)
             SetValue(Ctrl_Foco_EnterProperty, value)

@@ -197,7 +197,7 @@ Public Class JaltaRioDataGrid
 
     Public Property Selected_Item As Object
         Get
-            Return CType(GetValue(Selected_ItemProperty), Object)
+            Return GetValue(Selected_ItemProperty)
         End Get
         Set(value As Object)
             SetValue(Selected_ItemProperty, value)
@@ -208,7 +208,7 @@ Public Class JaltaRioDataGrid
 
     Public Property SelectedItemBinding As Object
         Get
-            Return CType(GetValue(SelectedItemBindingProperty), Object)
+            Return GetValue(SelectedItemBindingProperty)
         End Get
         Set(value As Object)
             SetValue(SelectedItemBindingProperty, value)
@@ -219,7 +219,7 @@ Public Class JaltaRioDataGrid
 
     Public Property Linha As Object
         Get
-            Return CType(GetValue(LinhaProperty), Object)
+            Return GetValue(LinhaProperty)
         End Get
         Set(value As Object)
             SetValue(LinhaProperty, value)
@@ -230,7 +230,7 @@ Public Class JaltaRioDataGrid
 
     Public Property Linha_Clicada As Object
         Get
-            Return CType(GetValue(Linha_ClicadaProperty), Object)
+            Return GetValue(Linha_ClicadaProperty)
         End Get
         Set(value As Object)
             SetValue(Linha_ClicadaProperty, value)
@@ -241,7 +241,7 @@ Public Class JaltaRioDataGrid
 
     Public Property Selected_Item_Propriedade As Object
         Get
-            Return CType(GetValue(Selected_Item_PropriedadeProperty), Object)
+            Return GetValue(Selected_Item_PropriedadeProperty)
         End Get
         Set(value As Object)
             SetValue(Selected_Item_PropriedadeProperty, value)
@@ -626,7 +626,7 @@ Public Class JaltaRioDataGrid
 
     Public Property Celula_Rodape As Object
         Get
-            Return CType(GetValue(Celula_RodapeProperty), Object)
+            Return GetValue(Celula_RodapeProperty)
         End Get
         Set(value As Object)
             SetValue(Celula_RodapeProperty, value)
@@ -659,7 +659,7 @@ Public Class JaltaRioDataGrid
 
     Public Property Lista_Filtrada As Object
         Get
-            Return CType(GetValue(Lista_FiltradaProperty), Object)
+            Return GetValue(Lista_FiltradaProperty)
         End Get
         Set(value As Object)
             SetValue(Lista_FiltradaProperty, value)
@@ -760,7 +760,7 @@ Public Class JaltaRioDataGrid
 
     Public Property ItemDoubleClick As Object
         Get
-            Return CType(GetValue(ItemDoubleClickProperty), Object)
+            Return GetValue(ItemDoubleClickProperty)
         End Get
         Set(value As Object)
             SetValue(ItemDoubleClickProperty, value)
@@ -771,7 +771,7 @@ Public Class JaltaRioDataGrid
 
     Public Property ItensAgrupadosItemsSource As Object
         Get
-            Return CType(GetValue(ItensAgrupadosItemsSourceProperty), Object)
+            Return GetValue(ItensAgrupadosItemsSourceProperty)
         End Get
         Set(value As Object)
             SetValue(ItensAgrupadosItemsSourceProperty, value)
@@ -837,7 +837,7 @@ Public Class JaltaRioDataGrid
 
     Public Property TeclasEspeciaisGrid As Object
         Get
-            Return CType(GetValue(TeclasEspeciaisGridProperty), Object)
+            Return GetValue(TeclasEspeciaisGridProperty)
         End Get
         Set(value As Object)
             SetValue(TeclasEspeciaisGridProperty, value)
@@ -892,7 +892,7 @@ Public Class JaltaRioDataGrid
 
     Public Property ConteudoVazio As Object
         Get
-            Return CType(GetValue(ConteudoVazioProperty), Object)
+            Return GetValue(ConteudoVazioProperty)
         End Get
         Set(value As Object)
             SetValue(ConteudoVazioProperty, value)
@@ -969,7 +969,7 @@ Public Class JaltaRioDataGrid
 
     Public Property Controlador As Object
         Get
-            Return CType(GetValue(ControladorProperty), Object)
+            Return GetValue(ControladorProperty)
         End Get
         Set(value As Object)
             SetValue(ControladorProperty, value)
@@ -991,7 +991,7 @@ Public Class JaltaRioDataGrid
 
     Public Property PART_Removido As Object
         Get
-            Return CType(GetValue(PART_RemovidoProperty), Object)
+            Return GetValue(PART_RemovidoProperty)
         End Get
         Set(value As Object)
             SetValue(PART_RemovidoProperty, value)

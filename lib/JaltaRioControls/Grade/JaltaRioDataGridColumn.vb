@@ -34,7 +34,7 @@ Public Class JaltaRioDataGridColumn
 
     Public Property Tag As Object
         Get
-            Return CType(GetValue(TagProperty), Object)
+            Return GetValue(TagProperty)
         End Get
         Set(value As Object)
             SetValue(TagProperty, value)
@@ -45,7 +45,7 @@ Public Class JaltaRioDataGridColumn
 
     Public Property Cabecalho As Object
         Get
-            Return CType(GetValue(CabecalhoProperty), Object)
+            Return GetValue(CabecalhoProperty)
         End Get
         Set(value As Object)
             SetValue(CabecalhoProperty, value)
@@ -309,7 +309,7 @@ Public Class JaltaRioDataGridColumn
 
     Public Property JaltaRioDataGrid_Coluna_Visivel As Object
         Get
-            Return CType(GetValue(JaltaRioDataGrid_Coluna_VisivelProperty), Object)
+            Return GetValue(JaltaRioDataGrid_Coluna_VisivelProperty)
         End Get
         Set(value As Object)
             SetValue(JaltaRioDataGrid_Coluna_VisivelProperty, value)
@@ -1068,7 +1068,7 @@ Public Class JaltaRioDataGridColumn
 
     Public Property Controlador As Object
         Get
-            Return CType(GetValue(ControladorProperty), Object)
+            Return GetValue(ControladorProperty)
         End Get
         Set(value As Object)
             SetValue(ControladorProperty, value)
@@ -1079,7 +1079,7 @@ Public Class JaltaRioDataGridColumn
 
     Public Property Text_Chave As Object
         Get
-            Return CType(GetValue(Text_ChaveProperty), Object)
+            Return GetValue(Text_ChaveProperty)
         End Get
         Set(value As Object)
             SetValue(Text_ChaveProperty, value)
@@ -1090,7 +1090,7 @@ Public Class JaltaRioDataGridColumn
 
     Public Property Valor_Chave As Object
         Get
-            Return CType(GetValue(Valor_ChaveProperty), Object)
+            Return GetValue(Valor_ChaveProperty)
         End Get
         Set(value As Object)
             SetValue(Valor_ChaveProperty, value)
@@ -1101,7 +1101,7 @@ Public Class JaltaRioDataGridColumn
 
     Public Property Valor_Detalhe As Object
         Get
-            Return CType(GetValue(Valor_DetalheProperty), Object)
+            Return GetValue(Valor_DetalheProperty)
         End Get
         Set(value As Object)
             SetValue(Valor_DetalheProperty, value)
@@ -1112,7 +1112,7 @@ Public Class JaltaRioDataGridColumn
 
     Public Property Valor_Salvar As Object
         Get
-            Return CType(GetValue(Valor_SalvarProperty), Object)
+            Return GetValue(Valor_SalvarProperty)
         End Get
         Set(value As Object)
             SetValue(Valor_SalvarProperty, value)
@@ -1145,7 +1145,7 @@ Public Class JaltaRioDataGridColumn
 
     Public Property Coluna_Click As Object
         Get
-            Return CType(GetValue(Coluna_ClickProperty), Object)
+            Return GetValue(Coluna_ClickProperty)
         End Get
         Set(value As Object)
             SetValue(Coluna_ClickProperty, value)
@@ -1156,7 +1156,7 @@ Public Class JaltaRioDataGridColumn
 
     Public Property Coluna_Dupla_Click As Object
         Get
-            Return CType(GetValue(Coluna_Dupla_ClickProperty), Object)
+            Return GetValue(Coluna_Dupla_ClickProperty)
         End Get
         Set(value As Object)
             SetValue(Coluna_Dupla_ClickProperty, value)

@@ -15,7 +15,7 @@ Public Class JaltaRioDataGridColuna_Botao
 
     Public Property Imagem As Object
         Get
-            Return CType(GetValue(ImagemProperty), Object)
+            Return GetValue(ImagemProperty)
         End Get
         Set(value As Object)
             SetValue(ImagemProperty, value)
@@ -59,7 +59,7 @@ Public Class JaltaRioDataGridColuna_Botao
 
     Public Property Estilo As Object
         Get
-            Return CType(GetValue(EstiloProperty), Object)
+            Return GetValue(EstiloProperty)
         End Get
         Set(value As Object)
             SetValue(EstiloProperty, value)

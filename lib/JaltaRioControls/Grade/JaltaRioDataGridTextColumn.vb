@@ -6,7 +6,7 @@ Public Class JaltaRioDataGridTextColumn
 
     Public Property Tag As Object
         Get
-            Return CType(GetValue(TagProperty), Object)
+            Return GetValue(TagProperty)
         End Get
         Set(value As Object)
             SetValue(TagProperty, value)
@@ -61,7 +61,7 @@ Public Class JaltaRioDataGridTextColumn
 
     Public Property ToolTip As Object
         Get
-            Return CType(GetValue(ToolTipProperty), Object)
+            Return GetValue(ToolTipProperty)
         End Get
         Set(value As Object)
             SetValue(ToolTipProperty, value)
