@@ -1,4 +1,4 @@
-' The members of the new tax burden window that its first-commit piece (Tela_Atualizar_Nova_Carga_Tributaria.xaml.vb)
+' The members of the new tax burden window that its code-behind (Tela_Atualizar_Nova_Carga_Tributaria.xaml.vb)
 ' reads: the controller of the tax burden (its data context) and the close button it enables.
 Partial Public Class Tela_Atualizar_Nova_Carga_Tributaria
 

@@ -5,7 +5,7 @@ Imports S9_Funcoes
 Imports S9_Utilitarios_Dados
 
 ' The lot and serial-number searches of the expedition's reader fields, which the screen's constructor wires
-' (AddHandler ... Clicou_Lupa) and no first-commit file holds: the lots or serial numbers of the current item's
+' (AddHandler ... Clicou_Lupa) and no other file holds: the lots or serial numbers of the current item's
 ' product in the branch; the choice goes to the item through _Tela_Lote_Selecionou_Entidade and
 ' _Tela_Serie_Selecionou_Entidade.
 Partial Public Class DockedScreen2

@@ -2,7 +2,7 @@ Imports System.Windows
 Imports S9_Classes
 Imports S9_Funcoes
 
-' The employee groups register's members that its first-commit piece (Tela_Grupos_Funcionarios.xaml.vb) calls and its
+' The employee groups register's members that its code-behind (Tela_Grupos_Funcionarios.xaml.vb) calls and its
 ' buttons: the area's controllers (Controlador, from the screen it is placed in), the tooltips, the fields each user
 ' may edit, and the new, edit, members, save and delete of the groups (table Grupos_Funcionarios).
 Partial Public Class Tela_Grupos_Funcionarios

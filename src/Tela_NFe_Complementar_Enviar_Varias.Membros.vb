@@ -9,7 +9,7 @@ Imports S9_Classes.Extensoes
 Imports S9_Funcoes
 Imports S9_Utilitarios_Dados
 
-' The pieces of the complementary NF-e batch sending screen that the first commit filed in Tela_NFe_Complementar.vb
+' The pieces of the complementary NF-e batch sending screen that are filed in Tela_NFe_Complementar.vb
 ' (a file of pieces of four screens, out of the build): its export and sending, its support XML export and the
 ' distribution XML button of its grid.
 Partial Public Class Tela_NFe_Complementar_Enviar_Varias
