@@ -413,7 +413,7 @@ Partial Public MustInherit Class MovementScreenBase
     Private Sub Tela_Saidas_SizeChanged(sender As Object, e As SizeChangedEventArgs) Handles Me.SizeChanged
         ' Resizes that happen before Loaded are ignored. After that, the current tab is laid out
         ' again.
-        If CType(Me, FrameworkElement).IsLoaded Then
+        If IsLoaded Then
             Aumentar_Aba(_Aba_Atual, False)
         End If
     End Sub

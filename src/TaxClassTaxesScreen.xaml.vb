@@ -64,7 +64,7 @@ Partial Public Class TaxClassTaxesScreen
         Get
             ' Walks the logical tree, so it resolves only once this control is attached under the
             ' parent screen. Until then it returns Nothing and searches again on the next call.
-            If _Tela_Pai Is Nothing Then _Tela_Pai = Arvore_Logica.Localiza_Logical_Parent(Of Tela_Configurar_Classes_Impostos)(CType(Me, DependencyObject), Nothing)
+            If _Tela_Pai Is Nothing Then _Tela_Pai = Arvore_Logica.Localiza_Logical_Parent(Of Tela_Configurar_Classes_Impostos)(Me, Nothing)
             Return _Tela_Pai
         End Get
     End Property

@@ -156,7 +156,7 @@ Partial Public Class Tela_Caixa_Movimento_v2
 
         Me.Slider_Menu.SelectedIndex = 0
 
-        Funcoes.Limpa_Mensagens_Erro(CType(Me, UserControl))
+        Funcoes.Limpa_Mensagens_Erro(Me)
 
         Me.Controlador.Limpar_Valores()
 

@@ -169,7 +169,7 @@ Public Class Tela_Configuracao_Layout_Email
         Expander_Cabecalho2.IsExpanded = False
         Expander_Rodape.IsExpanded = False
 
-        Limpa_Mensagens_Erro(DirectCast(Me, UIElement))
+        Limpa_Mensagens_Erro(Me)
         B_Gravar.Ocultar_Gravado()
 
         If Novo_Codigo = 0 Then
