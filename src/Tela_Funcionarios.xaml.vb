@@ -1203,8 +1203,7 @@ Partial Public Class Tela_Funcionarios
     ''' </summary>
     Public Property _Senha As String
         Get
-            Dim Senha As String = _Tela_Pai.Controlador.Linha.Senha
-            Return Senha
+            Return _Tela_Pai.Controlador.Linha.Senha
         End Get
         Set(ByVal value As String)
             _Tela_Pai.Controlador.Linha.Senha = value

@@ -538,8 +538,7 @@ Partial Public Class Tela_Movimento_Layout_Saida_Mercado_Fiscal
             ' receipt. In any other state the result is True without touching the printer.
             If Me.Controlador_Movimento.Controlador_Documentos_Fiscais.Situacao_Linha = Situacao_Linha.NFe_Rejeitada OrElse Me.Controlador_Movimento.Controlador_Documentos_Fiscais.Situacao_Linha = Situacao_Linha.NFCe_Contingencia_Offline Then
                 If Impressora_Fiscal.Instancia.Cupom_Aberto Then
-                    Dim cancelou = Me.Controlador_Movimento.Cancela_Cupom_Fiscal
-                    Return cancelou
+                    Return Me.Controlador_Movimento.Cancela_Cupom_Fiscal
                 End If
             End If
 
