@@ -3,7 +3,7 @@ Imports S9_Ambiente
 
 ''' <summary>
 ''' The order page of the quotation joined to its screen: the screen that holds it, the search of the entry
-''' operation and the button that makes the order (Gerar_Pedido, in the other piece), which only the Corporate
+''' operation and the button that makes the order (Gerar_Pedido, in another file of this class), which only the Corporate
 ''' editions may use.
 ''' </summary>
 Partial Public Class UC_Cotacao_Compra_Gerar_Pedido

@@ -87,7 +87,7 @@ Partial Public Class CardBlockedScreen
     ''' Tratar_Evento_Cartao_Bloqueado's Invoke returns at the first Await.
     ''' </summary>
     Private Async Sub Mostrar_Mensagem_Cartao_Bloqueado()
-        ' The blocked-card warning of the screen's other piece, focus back on the card field.
+        ' The blocked-card warning from the screen's other file, focus back on the card field.
         Await Exibir_Dialogo_Confirmacao_Excluir()
 
     End Sub
