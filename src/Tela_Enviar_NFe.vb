@@ -182,7 +182,7 @@ Public Partial Class Tela_Enviar_NFe
         B_Danfe_Click()
     End Sub
 
-    ''' <summary>E-mails the note not authorised, with its error, as the "Enviar erro" routine (Tela_Enviar_NFe.2.vb) does.</summary>
+    ''' <summary>E-mails the note not authorised, with its error, as the "Enviar erro" routine (Tela_Enviar_NFe.Email.vb) does.</summary>
     Private Sub Enviar_XML_Com_Erro_Por_Email()
         B_Email_Click(B_Email_Erro, Nothing)
     End Sub
