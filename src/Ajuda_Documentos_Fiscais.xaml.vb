@@ -2,7 +2,7 @@ Imports System.Windows
 Imports S9_Classe_Dados
 
 ''' <summary>
-''' Interaction logic for Ajuda_Entrada_Doc_Fiscal_Entrada.xaml
+''' Interaction logic for Ajuda_Documentos_Fiscais.xaml
 ''' </summary>
 Partial Public Class Ajuda_Documentos_Fiscais
     ''' <summary>
