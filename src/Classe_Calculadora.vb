@@ -13,6 +13,11 @@ Public Class Classe_Calculadora
     Dim WithEvents _UC_Calculadora As UC_Calculadora
 
     ''' <summary>
+    ''' The value the user confirmed on the calculator, passed on to whoever called it.
+    ''' </summary>
+    Public Event Retorna_Valor(ByVal Valor As Double)
+
+    ''' <summary>
     ''' Every call builds a new calculator, so panels from earlier calls stop reaching these
     ''' handlers.
     ''' </summary>
@@ -24,7 +29,8 @@ Public Class Classe_Calculadora
     End Sub
 
     ''' <summary>
-    ''' Cancel and a returned value both hide the panel the same way.
+    ''' Cancel and a returned value both hide the panel the same way; a returned value is then
+    ''' passed on through Retorna_Valor.
     ''' </summary>
     Private Sub _UC_Calculadora_Cancela_Calculadora() Handles _UC_Calculadora.Cancela_Calculadora
         Ocultar_Tela(_UC_Calculadora, 300, 0, True, Nothing, False, Nothing)
@@ -32,6 +38,7 @@ Public Class Classe_Calculadora
 
     Private Sub _UC_Calculadora_Retorna_Valor(ByVal Valor As Double) Handles _UC_Calculadora.Retorna_Valor
         Ocultar_Tela(_UC_Calculadora, 300, 0, True, Nothing, False, Nothing)
+        RaiseEvent Retorna_Valor(Valor)
     End Sub
 
 #End Region
