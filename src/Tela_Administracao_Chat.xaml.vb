@@ -111,7 +111,9 @@ Partial Public Class Tela_Administracao_Chat
     End Sub
 
     Private Sub Botao_Volta_Pagina_Click() Handles Botao_Volta_Pagina.Click
-        If Me._Pesquisando Then Exit Sub
+        ' Before the first page (or any search) the controller reads nothing and raises no
+        ' Pesquisa_Concluida, so the wait overlay would never leave.
+        If Me._Pesquisando OrElse Controlador_Conversas.Pagina_Atual <= 1 Then Exit Sub
 
         Me._Pesquisando = True
 
@@ -124,7 +126,8 @@ Partial Public Class Tela_Administracao_Chat
     End Sub
 
     Private Sub Botao_Avanca_Pagina_Click() Handles Botao_Avanca_Pagina.Click
-        If Me._Pesquisando Then Exit Sub
+        ' Past the last page (or before any search) likewise.
+        If Me._Pesquisando OrElse Controlador_Conversas.Ultima_Pagina Then Exit Sub
 
         Me._Pesquisando = True
 
