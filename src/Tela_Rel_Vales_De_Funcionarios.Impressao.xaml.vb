@@ -17,7 +17,7 @@ Partial Public Class Tela_Rel_Vales_De_Funcionarios
     ''' Runs the query, opens the report and logs the print. On a validation failure it marks the
     ''' field named in the exception and sends focus there.
     ''' </summary>
-    Private Async Sub btnImprimir_Click(sender As Object, e As RoutedEventArgs) Handles btnImprimir.Click
+    Private Async Sub btnImprimir_Click(sender As Object, e As RoutedEventArgs)
 
         ' Stays on the print button unless a catch branch matches the field name.
         Dim txt_Foco_Validacao As Control = btnImprimir
