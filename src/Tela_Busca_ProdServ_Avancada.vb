@@ -64,7 +64,7 @@ Public Class Tela_Busca_ProdServ_Avancada
     ''' </summary>
     Public Overrides ReadOnly Property Item_Selecionado As Linha_Pesquisa_Avancada_Prod_Serv
         Get
-            If _DataGrid_Busca.Visibility = Visibility.Visible Then
+            If _DataGrid_Busca IsNot Nothing AndAlso _DataGrid_Busca.Visibility = Visibility.Visible Then
                 Return DirectCast(_DataGrid_Busca.SelectedItem, Linha_Pesquisa_Avancada_Prod_Serv)
             Else
                 Return MyBase.Item_Selecionado
@@ -306,7 +306,7 @@ Public Class Tela_Busca_ProdServ_Avancada
             _DataGrid_Busca.Visibility = If(Nome_Template = "ProdServ_Consulta_2_DataGrid", Visibility.Visible, Visibility.Collapsed)
         End If
 
-        If _DataGrid_Busca.Visibility = Visibility.Visible Then
+        If _DataGrid_Busca IsNot Nothing AndAlso _DataGrid_Busca.Visibility = Visibility.Visible Then
             ' Page size depends on the grid's current height, so it is recalculated on every
             ' template change.
             Quantidade_Pagina_Grid = Calcula_Quantidade_Pagina()
