@@ -86,7 +86,7 @@ Partial Public Class Tela_Cli_For
         _UC_Cadastrais.VerificarCodigoIBGE()
     End Sub
     Private Sub _Busca_Cidades_Entrega_Selecionou_Entidade(Entidades_Selecionada As List(Of Cidades)) Handles _Busca_Cidades_Entrega.Selecionou_Entidade
-        Me.Controlador_Cli_For.Linha.Ordem_Cidade = Entidades_Selecionada.First.Ordem
+        Me.Controlador_Cli_For.Controlador_Cidade_Entrega.Ordem_Cidade = Entidades_Selecionada.First.Ordem
         Me.Controlador_Cli_For.Linha.Cidade_Entr = Entidades_Selecionada.First.Cidade
         Me.Controlador_Cli_For.Linha.Estado_Entr = Entidades_Selecionada.First.UF
         _UC_Entrega.VerificarCodigoIBGE()
