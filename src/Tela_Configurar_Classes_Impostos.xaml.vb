@@ -940,6 +940,7 @@ Public Class Tela_Configurar_Classes_Impostos
             ' Other exceptions only show the message. No step or page is reselected.
             Dialogo = New Dialogo(Tela_Raiz, Tela_Em_Si, _Texto_Titulo, ex.Message, Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Medio, Nothing, _Slider, False, "", True, False)
             Dialogo.Name = "Dialogo_Tela_Classes_Impostos_Erro_Nao_Gravado_Geral"
+            AddHandler Dialogo.Dialogo_Concluido, Sub(a1, a2) _Validando = False
 
         End Try
 
