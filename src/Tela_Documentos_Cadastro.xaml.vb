@@ -479,6 +479,7 @@ Public Class DocumentRegistrationScreen
         ElseIf Controlador.Linha.Tipo_Stream = 4 Then
             Try
                 Classe_Documentos.Gravar_Documento_Disco(Convert.FromBase64String(Controlador.Linha.Arquivo), Ambiente.Sistema.StartUpPath & "\" & Controlador.Linha.Nome_Arquivo)
+                TXTextControl_Overlay.TextControl.Load(Ambiente.Sistema.StartUpPath & "\" & Controlador.Linha.Nome_Arquivo, TXTextControl.StreamType.HTMLFormat)
 
             Catch ex As Exception
                 TXTextControl_Overlay.HideForm()
