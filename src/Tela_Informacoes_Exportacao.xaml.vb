@@ -101,17 +101,17 @@ Partial Public Class Tela_Informacoes_Exportacao
         B_Gravar.Focus()
         e.Objeto_Foco = B_Voltar
 
-        ' These become the restore point for Voltar, captured before Gravar_Linha runs, so they
-        ' hold the values being saved.
-        _Local_Original = _UC_Informacoes_Exportacao_Geral.Local.Text
-        _UF_Original = _UC_Informacoes_Exportacao_Geral.Estado.SelectedValue
-        _Local_Despacho_Original = _UC_Informacoes_Exportacao_Geral.Local_Despacho.Text
-
-        _Controlador_Itens_Original = _Controlador_Movimento.Controlador_Itens
-
         Try
             _Controlador_Movimento.Gravar_Linha()
             e.Ocorreu_Erro = False
+
+            ' The saved values become the restore point for Voltar, only once Gravar_Linha has
+            ' succeeded; after a failed save Voltar still restores the values from before.
+            _Local_Original = _UC_Informacoes_Exportacao_Geral.Local.Text
+            _UF_Original = _UC_Informacoes_Exportacao_Geral.Estado.SelectedValue
+            _Local_Despacho_Original = _UC_Informacoes_Exportacao_Geral.Local_Despacho.Text
+
+            _Controlador_Itens_Original = _Controlador_Movimento.Controlador_Itens
 
             ' Restarted only after a successful save; on an exception the checker keeps its
             ' earlier state.
