@@ -35,6 +35,8 @@ Public Class Tela_ProdServ_Busca
         ' Each page request fetches 20 items.
         Me._Controlador_Produtos.Qtde_Por_Pagina = 20
         DataContext = _Controlador_Produtos
+        ' The product editor opened by the new button and by a double-click works on this list's controller.
+        _Tela_Produtos = New Tela_ProdServ With {.Controlador_Produtos = _Controlador_Produtos}
 
         ' The recent-items panel, its spinner and its worker are set up only when not running via
         ' the internet. Otherwise _Ultimos_Acessos stays Nothing.
