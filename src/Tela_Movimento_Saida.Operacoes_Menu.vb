@@ -41,9 +41,8 @@ Partial Public Class Tela_Movimento_Saida
                 ' A Nothing or empty list means every item was carried over, so there is nothing
                 ' to report.
                 If Retorno.CopyResult.Lista_Itens_Nao_Adicionados IsNot Nothing AndAlso Retorno.CopyResult.Lista_Itens_Nao_Adicionados.Count > 0 Then
-                    ' The not-imported notice is not shown now. It waits for the root screen's
-                    ' Loaded event, so it appears only after the root screen loads again.
-                    AddHandler Owner.Tela_Raiz.Loaded, AddressOf Retorno.ShowImportedItemsNotice
+                    ' The not-imported notice is shown as soon as the swap finishes.
+                    Retorno.ShowImportedItemsNotice()
                 End If
 
             Catch ex As Exception
