@@ -10,9 +10,10 @@ Public Class Tela_Movimento_Saida_Fiscal
     Inherits Tela_Movimento_Saida
 
     ''' <summary>
-    ''' As an Async Sub, its exceptions go to the WPF dispatcher and never reach the caller.
+    ''' Its exceptions reach the discount or surcharge panel that raised the change, which shows
+    ''' them and stays open.
     ''' </summary>
-    Protected Overrides Async Sub Depois_Calcula_Acrescimo_Desconto()
+    Protected Overrides Sub Depois_Calcula_Acrescimo_Desconto()
         If Controlador_Movimento.Emite_Cupom_Fiscal Then
             If Not Impressora_Fiscal.Instancia.Verifica_Comunicacao(False) Then
                 Throw New Exception("Alteração não permitida. ECF sem comunicação.")
