@@ -591,14 +591,14 @@ Public Class Tela_Busca_ProdServ_Avancada
 #Region "PopUpFoto"
 
     ''' <summary>
-    ''' The photo popup works only with the ProdServ_Consulta_2_Simples template, only while the
+    ''' The photo popup works only with the ProdServ_Consulta_2_Simples3 template, only while the
     ''' screen is visible and only once item containers exist. It shows the first selected row. An
     ''' empty selection closes the popup.
     ''' </summary>
     Public Sub Exibir_PopUp(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles ListBox_Busca.SelectionChanged
         Dim Tela_Busca_PopUp = Localiza_Visual_Parent(Of Tela_Busca_Simples(Of S9DbContext, Prod_Serv, Linha_Pesquisa_Avancada_Prod_Serv, Classe_ProdServ_Pesquisa_Avancada, Tela_ProdServ))(DirectCast(sender, ListBox), Nothing)
 
-        If (Controlador.Template_Atual = "ProdServ_Consulta_2_Simples") = False Then Exit Sub
+        If (Controlador.Template_Atual = "ProdServ_Consulta_2_Simples3") = False Then Exit Sub
 
         If Tela_Busca_PopUp IsNot Nothing Then
             If Tela_Busca_PopUp.IsVisible = False Then Exit Sub

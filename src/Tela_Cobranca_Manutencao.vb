@@ -359,6 +359,7 @@ Public Class Tela_Cobranca_Manutencao
             Oculta_Espera_Circular_Pesquisa()
 
         Catch ex As Exception
+            Oculta_Espera_Circular_Pesquisa()
             ' After the error dialog closes, focus moves to the next element.
             Dim _Callback As Dialogo.CallBack_Opcional = Sub() Me.MoveFocus(New TraversalRequest(FocusNavigationDirection.Next))
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si,

@@ -236,7 +236,7 @@ Public Class Tela_Contas_Bancarias
                 Log.Escrever([Enum].Modulo.Cadastros, [Enum].Telas.Contas_Bancarias, [Enum].Acao_INTERMEDIARIO.Incluir, Texto)
             Else
                 Dim Texto As String = "Alterou o registro " & Me.Controlador.Linha.Codigo
-                Log.Escrever([Enum].Modulo.Cadastros, [Enum].Telas.Contas_Bancarias, [Enum].Acao_INTERMEDIARIO.Incluir, Texto)
+                Log.Escrever([Enum].Modulo.Cadastros, [Enum].Telas.Contas_Bancarias, [Enum].Acao_INTERMEDIARIO.Alterar, Texto)
             End If
         Catch det_Erro As S9_Excecao.Excecoes.Validacao.Campo_Obrigatorio_Branco
             e.Ocorreu_Erro = True

@@ -810,6 +810,14 @@ Public Class Tela_Movimento_Ordem_Servico_Manutencao : Inherits UserControl : Im
                                                                                    New String() {"Sim", "Não"},
                                                                                    New String() {"Estilo_Botao_Apagar", "Estilo_Botao_Busca"},
                                                                                    False, "Não", Tamanhos_Dialogo_Modal.Grande, Nothing, Nothing, False, "", True, False)
+                                                  ' "Sim" opens the new sale on its own screen, found by its Ordem.
+                                                  AddHandler Dialogo_Saida.Dialogo_Concluido, Sub(Dlg, args)
+                                                                                                  If Dlg.Botao_Selecionado <> "Sim" Then Exit Sub
+                                                                                                  Dim Tela As New Tela_Movimento_Saida(False)
+                                                                                                  Tela.Configurar(Tela_Pai.Menu_Pai, Tela_Pai.Menu_Pai.Movimento, "Saídas", False)
+                                                                                                  Tela_Pai.Menu_Pai.Desacoplar(Tela, False)
+                                                                                                  Tela.Editar(Retorno.Ordem_Saida, True, 0, True)
+                                                                                              End Sub
                                               End If
                                           End Sub, False, Nothing)
         End If

@@ -50,7 +50,9 @@ Partial Public Class Tela_Movimento_Saida
                 Mensagem = "Nenhum Ordem de Serviço importada até o momento."
             End If
         Catch ex As Exception
-            ' Errors are shown in the same dialog instead of being rethrown.
+            ' Errors are shown in the same dialog instead of being rethrown. The hide is
+            ' synchronous because Await cannot appear in a Catch block.
+            Modulo_Animacoes.Ocultar_Tela(Animacao, 300, 0, True, Nothing, False, Nothing)
             Mensagem = Funcoes.Monta_String_Excecoes(ex)
         End Try
 

@@ -225,7 +225,7 @@ Partial Public Class Tela_Movimento_Saida
             Public Search As Tela_Busca_Simples(Of S9DbContext, Movimento, Movimento_Transferencia_Detalhes, Classe_Saida_Tela_Transferencia, Tela_Transferencia_Entre_Filiais)
             Public Owner As ImportaOrdensHolder
 
-            Public Async Sub OnTransferSearchFinished(Cancelado As Boolean, Entidade_Selecionada As Movimento_Transferencia_Detalhes)
+            Public Sub OnTransferSearchFinished(Cancelado As Boolean, Entidade_Selecionada As Movimento_Transferencia_Detalhes)
 
                 Dim Detalhes As New TransferItemsImporter()
                 Detalhes.Detail = Entidade_Selecionada
@@ -236,9 +236,9 @@ Partial Public Class Tela_Movimento_Saida
                     Importacao.TransferHandler = Me
                     Importacao.ValidationMessage = ""
 
-                    ' ImportTransferItems runs off the UI thread. ShowTransferResult runs after
-                    ' the Await on the UI thread, because it opens dialogs and moves focus.
-                    Await Task.Run(New Action(AddressOf Importacao.ImportTransferItems))
+                    ' ImportTransferItems runs on the UI thread: it adds the items to the list the
+                    ' screen is bound to. ShowTransferResult then opens dialogs and moves focus.
+                    Importacao.ImportTransferItems()
 
                     Importacao.ShowTransferResult()
                 End If
@@ -259,8 +259,13 @@ Partial Public Class Tela_Movimento_Saida
                     Public Sub ImportTransferItems()
                         ' The search controller must be loaded with the transfer's items first.
                         ' The import call below reads its items from that same controller.
-                        TransferHandler.Search.Controlador.Controlador_Itens.Pesquisar(TransferDetailHolder.Detail.Ordem_Movimento)
-                        ItemErrors = TransferHandler.Owner.Screen.Controlador_Movimento.Importar_Itens_Sem_Configuracao(TransferHandler.Search.Controlador, False, False)
+                        ' A failure becomes the message ShowTransferResult shows.
+                        Try
+                            TransferHandler.Search.Controlador.Controlador_Itens.Pesquisar(TransferDetailHolder.Detail.Ordem_Movimento)
+                            ItemErrors = TransferHandler.Owner.Screen.Controlador_Movimento.Importar_Itens_Sem_Configuracao(TransferHandler.Search.Controlador, False, False)
+                        Catch ex As Exception
+                            ValidationMessage = Funcoes.Monta_String_Excecoes(ex)
+                        End Try
                     End Sub
 
                     Public Sub ShowTransferResult()

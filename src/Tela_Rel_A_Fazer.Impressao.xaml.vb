@@ -11,7 +11,7 @@ Partial Public Class Tela_Rel_A_Fazer
     ''' <summary>
     ''' Prints the to-do report. Only the Geral type runs a query and writes the log.
     ''' </summary>
-    Private Async Sub _Imprimir_Click_000(sender As Object, e As RoutedEventArgs) Handles btnImprimir.Click
+    Private Async Sub _Imprimir_Click_000(sender As Object, e As RoutedEventArgs)
         Dim _Tela_Espera As New Espera_Circular
         Dim _Ctrl_Focado As Windows.UIElement = Nothing
         Dim _Tab_Index As Windows.Controls.UserControl = Nothing

@@ -377,9 +377,9 @@ Partial Public Class UC_Alteracao_Preco_Filtros
         _Pesquisa_Prod_Serv.Controlador.Controlador_Filtro.Limpar_Propriedades()
 
         With _Pesquisa_Prod_Serv.Controlador.Controlador_Filtro_Busca_Avancada
-            ' The item type is fixed to the code read for Tipo_Item.Serv. Its selector is disabled
+            ' The item type is fixed to the code read for Tipo_Item.Produto. Its selector is disabled
             ' so the user cannot change it from the filter panel.
-            .Tipo_Prod_Serv = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Classes.Classe_ProdServ_Filtros_Avancados.Tipo_Item.Serv)
+            .Tipo_Prod_Serv = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Classes.Classe_ProdServ_Filtros_Avancados.Tipo_Item.Produto)
             CType(_Pesquisa_Prod_Serv.UserControl_Filtro, UC_ProdServ_Busca_Avancada_Filtro_Consulta_2).Tipo_Item.IsEnabled = False
 
             ' MinHeight and MinWidth belong to the screen itself, not to the With target, even

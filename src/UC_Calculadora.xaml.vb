@@ -343,8 +343,12 @@ Public Class UC_Calculadora : Inherits JaltaRioControls.JaltaRioTela_Acoplavel
         End If
 
         ' Completes any pending operation first. For example, 2 + 3 × shows 5 and then waits to
-        ' multiply.
-        Faz_A_Conta()
+        ' multiply. An operator right after another only replaces it: the left operand is kept.
+        If _Operacao_Atual <> Operacoes.Nada AndAlso _Texto_Digitado = "" AndAlso _Valor_Atual = 0 Then
+            _Valor_Atual = _Valor_Anterior
+        Else
+            Faz_A_Conta()
+        End If
         Atualiza_Tela()
         Atualiza_Lista(_Valor_Atual)
 

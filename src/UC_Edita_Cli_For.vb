@@ -269,7 +269,7 @@ Public MustInherit Class UC_Edita_Cli_For(Of Tipo As {S9_Classes.Classe_Cli_For,
 
         If Controlador.Linha.Ordem <> 0 Then Exit Sub
 
-        Cod_Pre_existente = Controlador.Busca_Nome_Repetido(Me.CPF.Text)
+        Cod_Pre_existente = Controlador.Busca_CPF_Repetido(Me.CPF.Text)
         If Cod_Pre_existente = Nothing Then
             CPF.Mensagem_Atencao = ""
             Exit Sub

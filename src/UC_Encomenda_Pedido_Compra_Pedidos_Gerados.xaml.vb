@@ -198,17 +198,15 @@ Public Class UC_Encomenda_Pedido_Compra_Pedidos_Gerados
                 Dim Ordens As List(Of Integer) = (From F In Controlador_Encomendas_Entrada.Lista_Movimento_Encomenda
                                                   Select F.Controlador_Cli_For.Linha.Ordem).ToList
 
-                ' This counts contact rows, not suppliers. A supplier with two e-mail contacts
-                ' adds 2, and a supplier shared by two orders adds its rows once. For example, 3
-                ' orders and 3 such rows pass the check.
+                ' This counts suppliers with at least one e-mail contact, each once.
                 Qtd_Email = (From Contatos In db.Set(Of Cli_For_Contatos)()
                              Where Ordens.Contains(Contatos.Ordem_Cli_For) And Contatos.Email <> ""
-                             Select Contatos).Count
+                             Select Contatos.Ordem_Cli_For).Distinct.Count
             End Using
 
-            ' The send goes ahead only when that count equals the number of orders. Otherwise
-            ' nothing is sent.
-            If Qtd_Email <> Controlador_Encomendas_Entrada.Lista_Movimento_Encomenda.Count Then
+            ' The send goes ahead only when that count equals the number of the orders' suppliers.
+            ' Otherwise nothing is sent.
+            If Qtd_Email <> Controlador_Encomendas_Entrada.Lista_Movimento_Encomenda.Select(Function(F) F.Controlador_Cli_For.Linha.Ordem).Distinct.Count Then
                 Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_em_Si, "Atenção", "Um ou mais fornecedores não possuem e-mail cadastrado.", Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Normal, Nothing, Button_Imprimir_Enviar, Nothing, "", TextAlignment.Center, False, True, False)
                 Exit Sub
             End If

@@ -103,7 +103,7 @@ Partial Class EmployeeSearchScreen
         CType(_Pesquisa_ProdServ.UserControl_Filtro, UC_ProdServ_Busca_Avancada_Filtro_Consulta_2).Tipo_Item.IsEnabled = False
         _Pesquisa_ProdServ.Abrir_Selecao(Tela_Pai.Tela_Raiz, Tela_Pai.Tela_em_Si, Me, Busca_Codigo_Prod_Serv.Text)
         _Pesquisa_ProdServ.Label_Titulo.Text = "Produtos - Consulta 2"
-        _Pesquisa_ProdServ.Controlador.Controlador_Filtro_Busca_Avancada.Tipo_Prod_Serv = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Classes.Classe_ProdServ_Filtros_Avancados.Tipo_Item.Serv)
+        _Pesquisa_ProdServ.Controlador.Controlador_Filtro_Busca_Avancada.Tipo_Prod_Serv = JaltaRio_Funcoes.Ex_Enumeradores.Ler_Codigo(S9_Classes.Classe_ProdServ_Filtros_Avancados.Tipo_Item.Produto)
         ' Each lupa click builds a new search screen, so the handler is attached once per
         ' instance.
         AddHandler _Pesquisa_ProdServ.Terminou_Pesquisa, AddressOf OnProdServSearchFinished

@@ -24,9 +24,9 @@ Public Class UC_Movimento_Busca_Filtro_Cabecalho_Saida
 
     Private Sub B_Ajuda_Entrada_Doc_Fiscal_Click(sender As Object, e As RoutedEventArgs) Handles B_Ajuda_Entrada_Doc_Fiscal.Click
 
-        ' A new help popup is created only when none exists or the last one closed unexpectedly.
+        ' A new help popup is created only when none exists or the last one was closed.
         ' Otherwise a second click does nothing, so only one popup is open at a time.
-        If Ajuda_Entrada_NF_Importada Is Nothing OrElse Ajuda_Entrada_NF_Importada.Situacao = JaltaRioPopup_Situacao.Fechamento_Inesperado Then
+        If Ajuda_Entrada_NF_Importada Is Nothing OrElse Ajuda_Entrada_NF_Importada.Situacao = JaltaRioPopup_Situacao.Fechado Then
 
             Ajuda_Entrada_NF_Importada = New Ajuda_Entrada_Doc_Fiscal
 

@@ -163,7 +163,7 @@ Public Class UC_Movimento_Pedido_Venda_Entrega
             AddHandler Tela_Divisao_Item.Confirmou, Sub(Qtde_Dividir As Decimal)
                                                         Dim Ordem_Tela_Divisao As Integer
                                                         Try
-                                                            Ordem_Tela_Divisao = Controlador.Entrega_Parcial(CInt(Qtde_Dividir), Tela_Divisao_Item.Quantidade_Maxima)
+                                                            Ordem_Tela_Divisao = Controlador.Entrega_Parcial(Qtde_Dividir, Tela_Divisao_Item.Quantidade_Maxima)
 
                                                             S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(Tela_Divisao_Item, 300, 0, True, Sub() RaiseEvent Concluiu_Entrega(Ordem_Tela_Divisao))
                                                         Catch Ex As Exception

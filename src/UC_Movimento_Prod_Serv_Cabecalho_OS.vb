@@ -420,18 +420,18 @@ Public Class UC_Movimento_Prod_Serv_Cabecalho_OS : Inherits UC_Movimento_Prod_Se
 
                            Dispatcher.Invoke(Sub()
 
-                                      ' Nova_Linha must run first, because every read below is
-                                      ' from the newly created line.
+                                      ' The price table and type are read from the item just
+                                      ' added (Linha_Edicao), not from the blank new line.
                                       Controlador_Movimento.Controlador_Itens.Nova_Linha()
 
 
-                                      Ordem_Tabela_Preco = Controlador_Movimento.Controlador_Itens.Linha.Linha_Banco_Dados.Ordem_Tabela_Preco
+                                      Ordem_Tabela_Preco = Linha_Edicao.Linha_Banco_Dados.Ordem_Tabela_Preco
 
 
-                                      ' The new line's type decides whether its price table
+                                      ' The added item's type decides whether its price table
                                       ' order becomes the service default or the product
                                       ' default.
-                                      If Controlador_Movimento.Controlador_Itens.Linha.Linha_Banco_Dados.Tipo = Ler_Codigo(Enumerador.Tipos_Prod_Serv.Servico) Then
+                                      If Linha_Edicao.Linha_Banco_Dados.Tipo = Ler_Codigo(Enumerador.Tipos_Prod_Serv.Servico) Then
                                           Controlador_Movimento.Ordem_Tabela_Preco_Servico = Ordem_Tabela_Preco
                                       Else
                                           Controlador_Movimento.Ordem_Tabela_Preco_Produto = Ordem_Tabela_Preco

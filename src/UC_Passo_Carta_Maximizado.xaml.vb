@@ -28,6 +28,7 @@ Public Class UC_Passo_Carta_Maximizado
 
     Private Sub B_Gravar_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles B_Gravar.Click
         _DChecker.Pausado = True
+        _Tela_Pai.Controlador.Mensagem_Carta = Texto
         S9_Funcoes.Modulo_Animacoes.Ocultar_Tela(Me, 300, 0, True, Nothing, False, Nothing)
     End Sub
 

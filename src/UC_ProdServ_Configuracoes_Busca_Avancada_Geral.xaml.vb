@@ -38,9 +38,9 @@ Public Class UC_ProdServ_Configuracoes_Busca_Avancada_Geral
         End If
     End Sub
     Private Sub B_Ajuda_Tab_Preco_Consulta1_MouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles B_Ajuda_Tab_Preco_Consulta1.MouseUp
-        ' One help popup at a time: a new one opens only when none exists or the last is closing,
+        ' One help popup at a time: a new one opens only when none exists or the last was closed,
         ' so repeated clicks don't stack popups.
-        If edm Is Nothing OrElse edm.Situacao = JaltaRioPopup_Situacao.Fechando Then
+        If edm Is Nothing OrElse edm.Situacao = JaltaRioPopup_Situacao.Fechado Then
             edm = New Ajuda_Tab_Preco_Consulta1
             edm.Mostrar(Me,  B_Ajuda_Tab_Preco_Consulta1)
         End If

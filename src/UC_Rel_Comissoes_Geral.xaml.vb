@@ -49,7 +49,7 @@ Partial Public Class UC_Rel_Comissoes_Geral
     Private Sub Vendedor_Clicou_Lupa(sender As Object, e As Clicou_LupaEventArgs) Handles Text_Vendedor.Clicou_Lupa
         Dim Tecnico As Boolean = False
         Dim Vend_Tec As Boolean = False
-        ' Tecnico only switches the search title between technicians and employees.
+        ' Tecnico also switches the search title between technicians and employees.
         If Tela_Pai.Controlador.Comissao_De = Ler_Codigo(Enumerador.Relatorios.Vendedor_Relatorio_Comissoes_Com_Tecnico.Tecnico) OrElse
            Tela_Pai.Controlador.Comissao_De = Ler_Codigo(Enumerador.Relatorios.Vendedor_Relatorio_Comissoes_Com_Tecnico.Tecnico_Vendedor) Then
             Tecnico = True
@@ -76,12 +76,12 @@ Partial Public Class UC_Rel_Comissoes_Geral
             End Sub
         With _Pesquisa_Vendedores.Controlador.Controlador_Filtro
 
-            ' The filter always shows salespeople only, three records per page, whatever
-            ' commission type is chosen.
+            ' The filter follows the commission type: technicians for a technician's, salespeople
+            ' or technicians for a salesperson-technician's, otherwise salespeople; three records per page.
             .Todos_Vendedor_Tecnico = False
-            .Tecnico = False
+            .Tecnico = Tecnico OrElse Vend_Tec
             .Vendedor_Tecnico = False
-            .Vendedor = True
+            .Vendedor = Not Tecnico OrElse Vend_Tec
             .Todos_Vendedor_Tecnico = False
             .Registros_Pagina = 3
         End With
