@@ -192,11 +192,12 @@ Public Class UC_Encomenda_Pedido_Compra_Pedidos_Gerados
 
             'Verifica se todos os fornecedores possuem email cadastrado
             Dim Qtd_Email As Integer = 0
+            ' The orders' suppliers, each once.
+            Dim Ordens As List(Of Integer) = (From F In Controlador_Encomendas_Entrada.Lista_Movimento_Encomenda
+                                              Select F.Controlador_Cli_For.Linha.Ordem).Distinct.ToList
             ' The context is disposed once the count has run, because Count executes the query
             ' immediately.
             Using db As S9DbContext = S9DbContext.Conectar(Ambiente.Banco_Dados.Conexao_Shop9, Ambiente.Banco_Dados.Caminho_ArqID)
-                Dim Ordens As List(Of Integer) = (From F In Controlador_Encomendas_Entrada.Lista_Movimento_Encomenda
-                                                  Select F.Controlador_Cli_For.Linha.Ordem).ToList
 
                 ' This counts suppliers with at least one e-mail contact, each once.
                 Qtd_Email = (From Contatos In db.Set(Of Cli_For_Contatos)()
@@ -206,7 +207,7 @@ Public Class UC_Encomenda_Pedido_Compra_Pedidos_Gerados
 
             ' The send goes ahead only when that count equals the number of the orders' suppliers.
             ' Otherwise nothing is sent.
-            If Qtd_Email <> Controlador_Encomendas_Entrada.Lista_Movimento_Encomenda.Select(Function(F) F.Controlador_Cli_For.Linha.Ordem).Distinct.Count Then
+            If Qtd_Email <> Ordens.Count Then
                 Dialogo.Exibir(Tela_Pai.Tela_Raiz, Tela_em_Si, "Atenção", "Um ou mais fornecedores não possuem e-mail cadastrado.", Nothing, Nothing, False, "", Tamanhos_Dialogo_Modal.Normal, Nothing, Button_Imprimir_Enviar, Nothing, "", TextAlignment.Center, False, True, False)
                 Exit Sub
             End If
