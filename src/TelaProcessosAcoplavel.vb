@@ -231,9 +231,10 @@ Public Class TelaProcessosAcoplavel
 
     Private Sub _Controlador_Pastas_Pesquisa_Concluida(sender As Object, e As Pesquisa_ConcluidaEventArgs) Handles _Controlador_Pastas.Pesquisa_Concluida
 
-        ' Marks the completion as consumed here. On error the message is shown and the folder
-        ' tree is left unchanged.
+        ' Marks the completion as consumed here and takes down the folders' wait overlay. On
+        ' error the message is shown and the folder tree is left unchanged.
         e.Handled = True
+        If Not _Tela_Espera_Pastas.Parent Is Nothing Then Remove_Espera_Pastas()
         If Not e.Exception Is Nothing Then
 
             Dialogo.Exibir(Tela_Raiz, Tela_Em_Si, "Atenção",
@@ -952,6 +953,7 @@ Public Class TelaProcessosAcoplavel
         Dim _Foto_RTF As Mensagens_Foto_RTF = CType(ListBox_Mensagens.SelectedItem, Mensagens_Foto_RTF)
         Dim Item_Selecionado As ListBoxItem =
             CType(ListBox_Mensagens.ItemContainerGenerator.ContainerFromIndex(ListBox_Mensagens.SelectedIndex), ListBoxItem)
+        If Item_Selecionado Is Nothing Then Exit Sub
 
         Dim Menu_Item_Marcar As JaltaRioMenuItem =
             CType(Item_Selecionado.Template.FindName("TextBlock_Marcar", Item_Selecionado), JaltaRioMenuItem)
@@ -967,8 +969,8 @@ Public Class TelaProcessosAcoplavel
 
         Dim Espera As New Espera_Circular
         Dim Mensagem_Foto_RTF As Mensagens_Foto_RTF = CType(ListBox_Mensagens.SelectedItem, Mensagens_Foto_RTF)
-        ' Requires a selected message, whose Ordem is read without a check. The report query
-        ' runs before the wait screen is shown.
+        If Mensagem_Foto_RTF Is Nothing Then Exit Sub
+        ' The report query runs before the wait screen is shown.
         _Controlador_Mensagem_Relatorio.Pesquisa_Mensagens(True, Mensagem_Foto_RTF.Ordem)
         Exibir_Tela(Espera, Tela_Raiz, Tela_Em_Si, False, 300, 0, True,
                     Async Sub()

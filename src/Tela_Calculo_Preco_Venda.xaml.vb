@@ -79,17 +79,20 @@ Partial Public Class Tela_Calculo_Preco_Venda_Simplificado
         Me.Pesquisa2.Text = Ambiente.Configuracao_Produto.PESQUISA_2
         Me.Pesquisa3.Text = Ambiente.Configuracao_Produto.PESQUISA_3
 
-        ' Both blocks hide Grid_Pesquisas: when none of the three custom fields is enabled, or
-        ' when all three names are blank. Grid_Pesquisas also holds B_Remarcar, so hiding it
-        ' hides the Recalcular button too; F2 checks only IsEnabled and still reaches the
-        ' click handler. And evaluates every operand, so all three names must be non-Nothing
-        ' before Trim.
+        ' Both blocks hide the three search field boxes: when none of the three custom fields is
+        ' enabled, or when all three names are blank. Grid_Pesquisas stays, because it also
+        ' holds B_Remarcar, the Recalcular button. And evaluates every operand, so all three
+        ' names must be non-Nothing before Trim.
         If Ambiente.Configuracao_Produto.USAR_PESQUISA1 Or Ambiente.Configuracao_Produto.USAR_PESQUISA2 Or Ambiente.Configuracao_Produto.USAR_PESQUISA3 Then
             If Ambiente.Configuracao_Produto.PESQUISA_1.Trim.Length = 0 And Ambiente.Configuracao_Produto.PESQUISA_2.Trim.Length = 0 And Ambiente.Configuracao_Produto.PESQUISA_3.Trim.Length = 0 Then
-                Grid_Pesquisas.Visibility = Visibility.Collapsed
+                Stack_Pesquisa1.Visibility = Visibility.Collapsed
+                Stack_Pesquisa2.Visibility = Visibility.Collapsed
+                Stack_Pesquisa3.Visibility = Visibility.Collapsed
             End If
         Else
-            Grid_Pesquisas.Visibility = Visibility.Collapsed
+            Stack_Pesquisa1.Visibility = Visibility.Collapsed
+            Stack_Pesquisa2.Visibility = Visibility.Collapsed
+            Stack_Pesquisa3.Visibility = Visibility.Collapsed
         End If
 
     End Sub

@@ -286,11 +286,17 @@ Public Class Tela_Cobranca_Manutencao
                                                  If Cancelado Then Exit Sub
                                                  ' Assignments run one at a time, each awaited before
                                                  ' the next. The list is refreshed once, after all of
-                                                 ' them.
-                                                 For Each _Passos As View_Financeiro_Cobranca_Passos In _Selecionadas_Entity
-                                                     Await Task.Run(Function() ManutencaoFinanceiro.AtribuirResponsavelPassoCobrancaAsync(New ManutencaoFinanceiroParametros With {.Passo_Cobranca_Entity = _Passos.ID, .Funcionario_Entity = Entidade_Selecionada.ID}))
-                                                 Next
-                                                 Await Task.Run(Function() ManutencaoFinanceiro.PesquisarContasCobrancaAsync(Me.Controlador))
+                                                 ' them. A failure is shown in a dialog.
+                                                 Try
+                                                     For Each _Passos As View_Financeiro_Cobranca_Passos In _Selecionadas_Entity
+                                                         Await Task.Run(Function() ManutencaoFinanceiro.AtribuirResponsavelPassoCobrancaAsync(New ManutencaoFinanceiroParametros With {.Passo_Cobranca_Entity = _Passos.ID, .Funcionario_Entity = Entidade_Selecionada.ID}))
+                                                     Next
+                                                     Await Task.Run(Function() ManutencaoFinanceiro.PesquisarContasCobrancaAsync(Me.Controlador))
+                                                 Catch ex As Exception
+                                                     Dialogo.Exibir(Me.Tela_Raiz, Me.Tela_Em_Si, "Atenção", ex.Message,
+                                                                    Tamanho:=Tamanhos_Dialogo_Modal.Pequeno,
+                                                                    Botao_Focado:=Me.B_Atribuir_Cobranca)
+                                                 End Try
                                              End Sub
 
         _Busca.Abrir_Selecao(Me.Tela_Raiz, Me.Tela_Em_Si, Me.B_Avancar, "", Nothing, Me.B_Atribuir_Cobranca, False, True, True, True, True)

@@ -269,11 +269,14 @@ Public Class DocumentRegistrationScreen
         GravarLogVia(Enumerador.Tela_Origem_Logs.Carrega_Documento, Ambiente.Usuario_Atual.Instancia.Ordem, Via)
 
         ' These steps run after the spinner animation ends. A screen that is not yet hosted asks
-        ' the parent search screen to show it. The overlay stays hidden while the permissions
-        ' panel is open.
+        ' the parent search screen to show it (Loaded then renders the document); one already
+        ' hosted renders the saved record's document here, as Loaded does. The overlay stays hidden while the
+        ' permissions panel is open, and the checker restarts on the loaded record.
         Modulo_Animacoes.Ocultar_Tela(_Espera_Circular_Editar, , , , Sub()
                                                                         If Me.Parent Is Nothing Then
                                                                             _Tela_Pai.Exibe_Tela_Edicao()
+                                                                        ElseIf Not Abriu_Sem_Tela_Busca AndAlso Controlador.Linha.Ordem <> 0 Then
+                                                                            Carregar_Documento_Editar()
                                                                         End If
 
                                                                         If Not _Menu_Aberto Then
@@ -285,6 +288,8 @@ Public Class DocumentRegistrationScreen
                                                                         Setar_Foco()
 
                                                                         Me.DataContext = Controlador
+
+                                                                        _DChecker.Start()
                                                                     End Sub)
 
     End Sub

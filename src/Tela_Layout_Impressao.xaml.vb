@@ -1043,6 +1043,7 @@ Public Class PrintLayoutScreen
     Private Sub Importar_Arquivo()
         Dim d As New System.Windows.Forms.OpenFileDialog()
         d.Multiselect = False
+        d.Filter = "Arquivo de Layout (*.LT9)|*.LT9|Arquivo de Layout (*.TO9)|*.TO9|Arquivo de Layout (*.RB9)|*.RB9|Arquivo de Layout (*.CC9)|*.CC9|Arquivo de Layout (*.EP9)|*.EP9|Arquivo de Layout (*.EM9)|*.EM9"
         With d
             If .ShowDialog <> System.Windows.Forms.DialogResult.Cancel Then
                 If .FileName.Length = 0 Then Exit Sub
@@ -1051,9 +1052,9 @@ Public Class PrintLayoutScreen
                 _DC.Forcar_Carregar()
                 Try
                     Dim Filtro As String = ""
-                    ' The type passed to Importa_Arquivo comes from the dialog's FilterIndex, not
-                    ' from the file extension. When no case matches, it stays empty.
-                    Select Case CStr(Ex_Enumeradores.Ler_Item(Of Enumerador.Layout_Configuravel.Enum_Importar_Exportar_Arquivos, Integer)(CInt(.FilterIndex)))
+                    ' The type passed to Importa_Arquivo comes from the dialog's FilterIndex (one-based,
+                    ' in the enum's order), not from the file extension. When no case matches, it stays empty.
+                    Select Case CStr(Ex_Enumeradores.Ler_Item(Of Enumerador.Layout_Configuravel.Enum_Importar_Exportar_Arquivos, Integer)(CInt(.FilterIndex) - 1))
                         Case Enumerador.Layout_Configuravel.Enum_Importar_Exportar_Arquivos.LT9
                             Filtro = Enumerador.Layout_Configuravel.Enum_Tipos_Layout.Layout
                         Case Enumerador.Layout_Configuravel.Enum_Importar_Exportar_Arquivos.TO9

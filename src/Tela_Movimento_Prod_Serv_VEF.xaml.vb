@@ -308,8 +308,10 @@ Partial Public Class Tela_Movimento_Prod_Serv_VEF
             Exit Sub
         End If
 
-        ' The selected row is cast to the ungrouped row type.
-        Dim Item As View_Movimento_Prod_Serv_Detalhe_Estoque = CType(DataGrid_Resultados.SelectedItem, View_Movimento_Prod_Serv_Detalhe_Estoque)
+        ' A grouped row shows the history of its first item, the one its columns are read from.
+        Dim Item As View_Movimento_Prod_Serv_Detalhe_Estoque = If(Controlador.Exibindo_Lista_Agrupada,
+                                                                  CType(DataGrid_Resultados.SelectedItem, Produtos_Agrupados_VEF).Itens.First,
+                                                                  CType(DataGrid_Resultados.SelectedItem, View_Movimento_Prod_Serv_Detalhe_Estoque))
 
         Dim U As New UC_Movimento_Prod_Serv_VEF_Historico(Item, B_Historico)
         Modulo_Animacoes.Exibir_Tela(U, Tela_Raiz, Tela_em_Si)

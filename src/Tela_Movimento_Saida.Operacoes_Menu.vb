@@ -309,13 +309,18 @@ Partial Public Class Tela_Movimento_Saida
 
             ' The duplicate check runs on a worker thread. After the Await, the WPF context brings
             ' execution back to the UI thread, where the import adds the items to the list the screen
-            ' is bound to and ShowOrdemServicoResult shows its dialogs.
-            If Not Await Task.Run(New Func(Of Boolean)(AddressOf Importacao.HasImportedOrdemServico)) Then
-                Importacao.ImportOrdemServico()
-            Else
-                ' A repeated import is skipped, and the message below is shown instead.
-                Importacao.ValidationMessage = "Os itens dessa ordem de serviço já foram importados."
-            End If
+            ' is bound to and ShowOrdemServicoResult shows its dialogs. A failure of either becomes
+            ' the message ShowOrdemServicoResult shows.
+            Try
+                If Not Await Task.Run(New Func(Of Boolean)(AddressOf Importacao.HasImportedOrdemServico)) Then
+                    Importacao.ImportOrdemServico()
+                Else
+                    ' A repeated import is skipped, and the message below is shown instead.
+                    Importacao.ValidationMessage = "Os itens dessa ordem de serviço já foram importados."
+                End If
+            Catch ex As Exception
+                Importacao.ValidationMessage = Funcoes.Monta_String_Excecoes(ex)
+            End Try
 
             Importacao.ShowOrdemServicoResult()
 

@@ -276,9 +276,9 @@ Public Class Tela_Recebimento_Avulso_Envio_Notas
 
         Await T_Processo_Concluido_XML
 
-        ' This question is asked after the background task ends, whether its steps succeeded or
-        ' stopped early.
-        If S9_Ambiente.Utilitario.Janela_Simples.Pergunta(
+        ' This question is asked after the background task ends only when the task did not
+        ' finish (a step stopped early or the print failed); a finished task has asked it already.
+        If Not TaskMsg.Task.IsCompleted AndAlso S9_Ambiente.Utilitario.Janela_Simples.Pergunta(
                             Funcao_Envio_Automatico_Apos_Autorizar.Recuperar_Tipo_Envio()) Then
             Me.Controlador_Movimento.NFe_Processar_Impressao_Danfe()
 
@@ -333,6 +333,7 @@ Public Class Tela_Recebimento_Avulso_Envio_Notas
             Exit Function
         End If
         If Controla_CFOP_Codigo_Especifico_Produtos_Unicos() = False Then
+            Await Funcao_Geral.Migrar_Centro_de_Custo_Para_Array_API(False)
             Return
         End If
         If Me.Controlador_Movimento.NFe_Validar() = False Then

@@ -96,7 +96,10 @@ Partial Public Class Tela_Rel_Cli_For_Normal
 
     Private Sub FocusAndOpenReports()
         Relatorio.Retorno_Foco = btnImprimir
-        Me.Dispatcher.BeginInvoke(Sub() Controlador.Abrir_Relatorios())
+        Me.Dispatcher.BeginInvoke(Sub()
+                                      Controlador.Abrir_Relatorios()
+                                      Modulo_Animacoes.Ocultar_Tela(Tela_Espera)
+                                  End Sub)
     End Sub
 #End Region
 
@@ -184,7 +187,9 @@ Partial Public Class Tela_Rel_Cli_For_Normal
         End Try
 
         'Exibe a tela de Espera
-        Modulo_Animacoes.Exibir_Tela(Tela_Espera, Tela_Raiz, Tela_Em_Si, False, 100, 0, True, Nothing, Nothing, True, Nothing)
+        ' Not again when the search's handler has shown it already: showing it anew would drop
+        ' the callback that opens the reports.
+        If Tela_Espera.Parent Is Nothing Then Modulo_Animacoes.Exibir_Tela(Tela_Espera, Tela_Raiz, Tela_Em_Si, False, 100, 0, True, Nothing, Nothing, True, Nothing)
 
         'Define que o Focus sera trazido pelo relatorio
         Relatorio.Retorno_Foco = btnImprimir

@@ -193,7 +193,7 @@ Public Class Tela_Rel_Estoque
 
     Private Sub Tela_Estoque_Relatorio_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
 
-        ' Marked handled first and reset in Case Else, so P and Escape go no further.
+        ' Marked handled first and reset in Case Else, so Ctrl+P and Escape go no further.
         e.Handled = True
 
         Dim Ctrl_Apertado As Boolean = ((Keyboard.PrimaryDevice.Modifiers And ModifierKeys.Control) = ModifierKeys.Control)

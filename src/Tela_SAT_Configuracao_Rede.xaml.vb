@@ -186,7 +186,7 @@ Public Class Tela_SAT_Configuracao_Rede
         If _Controlador.config.proxy = Ex_Enumeradores.Ler_Codigo(Enumerador.SAT.Tipo_Proxy_Sat.Nao_Configurado) Then
             _Controlador.config.proxy_ip = ""
             _Controlador.config.proxy_porta = ""
-            _Controlador.config.usuario = ""
+            _Controlador.config.proxy_user = ""
             Text_Senha_Proxy.Password = ""
         End If
     End Sub

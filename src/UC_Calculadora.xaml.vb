@@ -24,6 +24,8 @@ Public Class UC_Calculadora : Inherits JaltaRioControls.JaltaRioTela_Acoplavel
     ''' <summary>The digits typed of _Valor_Atual since an operator (Calculadora_Digitacao); empty when the value was given otherwise.</summary>
     Private _Texto_Digitado As String = ""
     Private _Ponto_Digitado As Boolean
+    ''' <summary>Set by =: the next digit or point starts a new number instead of going on from the result.</summary>
+    Private _Novo_Numero As Boolean
     Private _Operacao_Atual As Operacoes
     ''' <summary>
     ''' Only 2 and 4 are handled by Atualiza_Tela. Any other value leaves the display text
@@ -113,6 +115,7 @@ Public Class UC_Calculadora : Inherits JaltaRioControls.JaltaRioTela_Acoplavel
     ''' "1.05". The 14-character cap matches the 14-digit limit in Faz_A_Conta.
     ''' </summary>
     Private Sub Numero_Digitado(Numero As Integer)
+        If _Novo_Numero Then _Valor_Atual = 0 : _Texto_Digitado = "" : _Ponto_Digitado = False : _Novo_Numero = False
         Dim Strinzona As String = Calculadora_Digitacao.Texto_Atual(_Texto_Digitado, _Valor_Atual)
 
         If (Len(Strinzona) = 14) Then
@@ -382,8 +385,9 @@ Public Class UC_Calculadora : Inherits JaltaRioControls.JaltaRioTela_Acoplavel
 
         Atualiza_Lista("=" & _Valor_Atual)
 
-        ' _Valor_Atual keeps the result, so the next operator continues from it.
+        ' _Valor_Atual keeps the result, so the next operator continues from it; a digit starts a new number.
         _Valor_Anterior = _Valor_Atual
+        _Novo_Numero = True
 
         _Operacao_Atual = Operacoes.Nada
 
@@ -466,6 +470,8 @@ Public Class UC_Calculadora : Inherits JaltaRioControls.JaltaRioTela_Acoplavel
             Beep()
             Exit Sub
         End If
+
+        If _Novo_Numero Then _Valor_Atual = 0 : _Texto_Digitado = "" : _Ponto_Digitado = False : _Novo_Numero = False
 
         If _Ponto_Digitado = True Then
             Beep()

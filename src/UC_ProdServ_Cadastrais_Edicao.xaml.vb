@@ -191,13 +191,13 @@ Partial Public Class ProdServDialogScreen
             End If
         End Using
 
-        ' The wait indicator closes on success and on failure alike, and the dirty checker
-        ' restarts either way.
+        ' The wait indicator closes on success and on failure alike; the dirty checker restarts
+        ' only after a save, so a failed one keeps the edits unsaved.
         Ocultar_Tela(_Espera_Gravar, 200, 0, True, Sub()
                                                       If Not Ocorreu_Erro Then
                                                           B_Gravar.Mostrar_Gravado()
+                                                          _DChecker.Start()
                                                       End If
-                                                      _DChecker.Start()
                                                   End Sub, False, Nothing)
     End Sub
 End Class

@@ -129,19 +129,19 @@ Public Class UC_Rel_Cli_For_Avancado
     End Sub
 
     Private Sub Filial_Registros_Nao_Compram_Clicou_Lupa(sender As Object, e As JaltaRioControls.Clicou_LupaEventArgs) Handles Filial_Registros_Nao_Compram.Clicou_Lupa
-        Tela_Pai.Controlador.Detalhe_Filial_Clientes_Que_Compram.Selecionar(Tela_Pai.Tela_Raiz,
+        Tela_Pai.Controlador.Detalhe_Filial_Filtro_Que_Nao_Compram.Selecionar(Tela_Pai.Tela_Raiz,
                                                                              Tela_Pai.Tela_Em_Si,
                                                                              "Filiais - Busca",
                                                                              Somente_Clientes_Nao_Compram_Vendem,
                                                                              Nothing,
-                                                                             Text_Filial.Text,
+                                                                             Filial_Registros_Nao_Compram.Text,
                                                                              Nothing, Nothing,
                                                                              Nothing,
                                                                              "",
                                                                              Nothing,
                                                                              Nothing,
                                                                              New Thickness(200, 70, 200, 70),
-                                                                             Text_Filial,
+                                                                             Filial_Registros_Nao_Compram,
                                                                              False,
                                                                              False,
                                                                              Nothing,

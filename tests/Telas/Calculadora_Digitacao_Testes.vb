@@ -17,7 +17,7 @@ Public Class Calculadora_Digitacao_Testes
 
         Assert.Equal("0.", Calculadora_Digitacao.Ponto("", 0))
         Assert.Equal("1.05", Calculadora_Digitacao.Ponto("1.05", 1.05))
-        ' After a result (5, nothing typed since), a digit goes on from it, as the calculator always did.
+        ' After a value given (5, nothing typed since, as after a sign change), a digit goes on from it.
         Assert.Equal("53", Calculadora_Digitacao.Digito("", 5, 3))
     End Sub
 

@@ -170,6 +170,8 @@ Public Class Classe_Cli_For_Relatorio
                         Dim Desde = CliQueCompraram_Inicial.Value.Date
                         Movimentos = Movimentos.Where(Function(M) M.Data >= Desde)
                     End If
+                    Dim Filial_Movimento = Chave_Filtro(Detalhe_Filial_Filtro_Que_Nao_Compram)
+                    If Filial_Movimento <> 0 Then Movimentos = Movimentos.Where(Function(M) M.Ordem_Filial = Filial_Movimento)
                     Consulta = Consulta.Where(Function(C) Movimentos.Any(Function(M) M.Ordem_Cli_For = C.Ordem) = Moveram)
                 End If
                 If Prospeccao Then Consulta = Consulta.Where(Function(C) Not Saidas.Any(Function(M) M.Ordem_Cli_For = C.Ordem))
