@@ -270,8 +270,8 @@ Public Class DocumentRegistrationScreen
 
         ' These steps run after the spinner animation ends. A screen that is not yet hosted asks
         ' the parent search screen to show it (Loaded then renders the document); one already
-        ' hosted renders the saved record's document here, as Loaded does. The overlay stays hidden while the
-        ' permissions panel is open, and the checker restarts on the loaded record.
+        ' hosted renders the saved record's document here, as Loaded does. The overlay stays
+        ' hidden while the permissions panel is open, and the checker restarts on the loaded record.
         Modulo_Animacoes.Ocultar_Tela(_Espera_Circular_Editar, , , , Sub()
                                                                         If Me.Parent Is Nothing Then
                                                                             _Tela_Pai.Exibe_Tela_Edicao()
