@@ -115,7 +115,7 @@ Public Class UC_Calculadora : Inherits JaltaRioControls.JaltaRioTela_Acoplavel
     ''' "1.05". The 14-character cap matches the 14-digit limit in Faz_A_Conta.
     ''' </summary>
     Private Sub Numero_Digitado(Numero As Integer)
-        If _Novo_Numero Then _Valor_Atual = 0 : _Texto_Digitado = "" : _Ponto_Digitado = False : _Novo_Numero = False
+        Inicia_Novo_Numero()
         Dim Strinzona As String = Calculadora_Digitacao.Texto_Atual(_Texto_Digitado, _Valor_Atual)
 
         If (Len(Strinzona) = 14) Then
@@ -139,6 +139,15 @@ Public Class UC_Calculadora : Inherits JaltaRioControls.JaltaRioTela_Acoplavel
 
         Atualiza_Tela()
 
+    End Sub
+
+    ''' <summary>After =, the next digit or point starts a new number: value, typed text and point flag are reset.</summary>
+    Private Sub Inicia_Novo_Numero()
+        If Not _Novo_Numero Then Exit Sub
+        _Valor_Atual = 0
+        _Texto_Digitado = ""
+        _Ponto_Digitado = False
+        _Novo_Numero = False
     End Sub
 
     Private Sub Atualiza_Tela()
@@ -471,7 +480,7 @@ Public Class UC_Calculadora : Inherits JaltaRioControls.JaltaRioTela_Acoplavel
             Exit Sub
         End If
 
-        If _Novo_Numero Then _Valor_Atual = 0 : _Texto_Digitado = "" : _Ponto_Digitado = False : _Novo_Numero = False
+        Inicia_Novo_Numero()
 
         If _Ponto_Digitado = True Then
             Beep()
